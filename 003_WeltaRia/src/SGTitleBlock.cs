@@ -1,0 +1,26 @@
+using ZALDETIA.CommonLibrary;
+using ZALDETIA.DataAccessLibrary;
+using ZALDETIA.StockprodDataAccess;
+using ZALDETIA.StockprodClassLibrary;
+namespace WeltaRia
+{
+	/// <summary>
+	/// This class represents the properties for a set of populated Titleblocks
+	/// </summary>
+
+	public class SGTitleBlock
+	{
+		public SGTitleBlock()
+		{
+		}
+		
+		#region Data Members
+		/// <summary>
+		/// All fields are strings that stay null until assigned. The constructor sets nothing.
+		/// </summary>
+		public string OverallThickness;
+        public string UnitType;
+		public string Glasses;
+		#endregion
+	}
+}

@@ -1,0 +1,32 @@
+using System;
+
+namespace DorroTo.GroupGrid.Aggregates
+{
+    public enum AggregateAction
+    {
+        None,
+        First,
+        Last,
+        Count,
+        NumericSum,
+        NumericAverage,
+        NumericMax,
+        NumericMin,
+        NumericRange,
+        DateMax,
+        DateMin,
+        DateRange,
+        YesNoAll,
+        YesNoAny
+    }
+
+    /// <summary>
+    /// Add is called once per cell value, and GetFormattedValue gives the summary text for display.
+    /// </summary>
+    public interface IGroupAggregate
+    {
+        AggregateAction Action { get; }
+        void Add(Object Value); 
+        string GetFormattedValue();
+    }
+}

@@ -1,0 +1,10 @@
+namespace DorroTo.RenderControl.Primes {
+    /// <summary>
+    /// Angle marks a dimension drawn along a slanted line instead of an axis.
+    /// </summary>
+    public enum DimensionOrientation {
+        Vertical,
+        Horizontal,
+        Angle
+    }
+}

@@ -1,0 +1,9 @@
+namespace DorroTo.RenderControl.Primes {
+    /// <summary>
+    /// Picks between one or two linear gradients for window fill.
+    /// </summary>
+    public enum WindowFillOptions {
+        LinearGradient,
+        DoubleLinearGradient
+    }
+}

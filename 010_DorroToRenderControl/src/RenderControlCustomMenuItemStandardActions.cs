@@ -1,0 +1,14 @@
+namespace DorroTo.RenderControl
+{
+	/// <summary>
+	/// Identifies defeult menu action types
+	/// </summary>
+	public enum RenderControlCustomMenuItemStandardActions
+	{
+		/// <summary>
+		/// Zero is the default, so an unset action reads as NotSpecified.
+		/// </summary>
+		NotSpecified=0,
+		CopyMirrorGrilles=1
+	}
+}

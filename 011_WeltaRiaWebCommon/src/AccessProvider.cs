@@ -1,0 +1,350 @@
+using System;
+
+namespace WeltaRia.WebCommon
+{
+	// Do NOT CHANGE, you can add, but not change, the order of these properties!!
+	public enum AuthApplications
+	{
+		/// <summary>
+		/// This value should only be used in cases where the authenticated application is not
+		/// known or should not otherwise be considered.
+		/// </summary>
+		NotSpecified = 0,
+		CenterPoint = 1,
+		CalnoVio = 2,
+		ZalnoTix = 3,
+		BOMGenerator = 4,
+		PKTestHarness = 5,
+		CreateLocalDatabase = 6,
+		Autoloader = 7,
+		Upgrader = 8,
+        CacheManager = 9
+	}
+
+    public static class ConfiguratorConstants
+    {
+        public const string WindowAndDoorConfiguratorImagesRelativePath = @"Configurators\PP\Images";
+    }
+
+
+
+    /// <summary>
+    /// This is the list of return codes which may be passed back from the server
+    /// to the client for the access provider web service.
+    /// </summary>
+    public enum ReturnCodes
+	{
+		/// <summary>
+		/// Members have no explicit values, so each number comes from position:
+		/// BadUserNameOrPassword = 0, Success = 4. Inserting or reordering shifts every later
+		/// number, so new codes go at the end.
+		/// </summary>
+		BadUserNameOrPassword,
+		NetworkProblems,
+		InvalidSessionID,
+		BadUserID,
+		Success,
+		SystemClosed,
+		UserLocked,
+		SystemError,
+		QuoteExpired,
+		QuoteInvalid,
+		ServerError,
+		DataConcurrencyError,
+		DBNull,
+		AccessServerDatabaseError,
+		InvalidDirectory,
+		InvalidFile,
+		QuoteLocked,
+		UserNotFound,
+		Canceled,
+		SupportIssue,
+		SuccessButPasswordAboutToExpire,
+		PasswordExpired,
+		DataNotFoundInDatabase,
+		NotFinished,
+		InvalidUserForApplication,
+		InvalidAuthenticationKey,
+		InactiveUser,
+		QuoteHasBeenArchived,
+		InvalidDeviceForUser,
+		ServerUpdating,
+        IncompatibleVersion,
+        FileNotFound
+	}
+
+    /// <summary>
+    /// This is the list of synchronization tables which may be synced via file transfer.  To add a new
+    /// table, append to the bottom of this list, and add the corresponding file name suffix into a case
+    /// statement in SyncUtilityMethodsDatabase.FileTransferDataSuffix().
+    /// </summary>
+    public enum LocalSynchronizationTableType
+    {
+        /// <summary>
+        /// None is 0, the value of an unset field.
+        /// </summary>
+        None,
+        LeadTimeCodes,
+    }
+
+    public enum LocalSyncType
+    {
+        Unknown,
+        ProductTypes,
+        HeldItemTypes
+    }
+
+    public enum AutoloaderMode
+    {
+        Enabled,
+        FileDownloadsDisabled
+    }
+
+    /// <summary>
+    /// Identifies a message that can be sent as a compressed charm or image message when Citrix messages are too long and blown up into 100-char chunks.
+    /// </summary>
+    public enum CompressedMessagesNQuotesTables
+    {
+        Quote,
+        LineItemMaster,
+        FaxReport,
+        SupportInfo
+    }
+
+    /// <summary>
+    /// This is the list of login synchronization categories which may be synced at login.  Each
+    /// category should be one bit in a long value.  Once a category is added the bit should never
+    /// be changed.
+    /// </summary>
+    [Flags]
+    public enum LoginSynchronizationCategories : long
+    {
+        /// <summary>
+        /// Categories combine with |. Example: BusinessSegments | ClientNotes = 10.
+        /// </summary>
+        None = 0,
+        AccessoryManagement = 1,
+        BusinessSegments = 2,
+        ClientDisclaimers = 4,
+        ClientNotes = 8,
+        ClientNoteTypes = 16,
+        ClientsTaxCodes = 32,
+        CustomLineTypes = 64,
+        CustomSetupCharges = 128,
+        DealerCustomerPaymentTerms = 256,
+        DealerVendors = 512,
+        DiscountCodes = 1024,
+        Discounts = 2048,
+        ExcludedDates = 4096,
+        HeldItemTypes = 8192,
+        InstallationCategories = 16384,
+        Installers = 32768,
+        Licenses = 65536,
+        OrderTypes = 131072,
+        PayTerms = 262144,
+        PriceBooks = 524288,
+        ProductTypes = 1048576,
+        Promotions = 2097152,
+        QuoteHeaderExpandableFields = 4194304,
+        ReasonCodes = 8388608,
+        ResponsibilityCodes = 16777216,
+        SalesRep = 33554432,
+        ShippingBranch = 67108864,
+        ShippingMethods = 134217728,
+        ShippingZone = 268435456,
+        TaxCode2 = 536870912,
+        Templates = 1073741824,
+        /// <summary>
+        /// From here on, values exceed int range (2^31 = 2147483648), which is why the enum is
+        /// backed by long. Each member is one bit, 2^0 through 2^50.
+        /// </summary>
+        TouchTimes = 2147483648,
+        TwoStepCompany = 4294967296,
+        Warranties = 8589934592,
+        WorkflowGroup = 17179869184,
+        WorkflowGroups = 34359738368,
+        WorkflowStatuses = 68719476736,
+        WorkflowUnavailableDates = 137438953472,
+        PKVendors = 274877906944,
+        TrainingData = 549755813888,
+        ProjectsQandAConfig = 1099511627776,
+        CenterPointViews = 2199023255552,
+        CustomerPriceItems = 4398046511104,
+        BrandVersionFilterRule = 8796093022208,
+        UserQuotePrintHeaders = 17592186044416,
+        GlobalSettings = 35184372088832,
+        MyFavorites = 70368744177664,
+        PricingProfile = 140737488355328,
+        ProductTreeNodeOverlayImages = 281474976710656,
+        ABTests = 562949953421312,
+        UserToTwoStepCompany = 1125899906842624,
+    }
+
+    [Flags]
+    public enum LimitedActionsAcceptedActions : long
+    {
+        None = 0,
+        Cancel = 1,
+        Delete = 2,
+        EditLine = 4,
+        EditQuoteHeader = 8,
+        Copy = 16,
+        QuoteSearch = 32,
+        DragDropLine = 64,
+        SendToCustomIntegration = 128,
+        /// <summary>
+        /// All is its own bit, not the union of the others (that would be 255). A value with only
+        /// All set has no other flag set.
+        /// </summary>
+        All = 256,
+    }
+
+    public struct Margin
+    {
+        /// <summary>
+        /// All four fields are 0 in a default Margin.
+        /// </summary>
+        public float MinMarkupPct;
+        public float MaxMarkupPct;
+        public float MinMarkupAmt;
+        public float MaxMarkupAmt;
+    }
+
+    public enum QuoteSearchContext
+    {
+        General,
+        ServiceOrder,
+        Returns,
+        TemplateOption,
+        Projects
+    }
+
+    public enum TwoStepCompanyMarkupTypes
+    {
+        /// <summary>
+        /// Discount and Neither take 1 and 2 from their position.
+        /// </summary>
+        Markup = 0,
+        /// <summary>
+        /// Markup Value field value for the Two Step Company areas that are only Discounts (like the Transaction Type markups).
+        /// </summary>
+        Discount,
+        /// <summary>
+        /// Markup Value field value for the Two Step Company areas that can be Discounts OR Markups (like the Product Type markups).
+        /// </summary>
+        Neither,
+    }
+
+    public enum TwoStepCompanyMarkupPriceTypes
+    {
+        /// <summary>
+        /// This should not be used, except for default value for comparisons, in which this might
+        /// match the default value of items.
+        /// </summary>
+        NotSet = 0,
+        DealerPrice,
+        ListPrice,
+    }
+
+    public interface IOwnedDataSerializable
+    {
+        void SerializeOwnedData(SerializationWriter writer, object context);
+        void DeserializeOwnedData(SerializationReader reader, object context);
+    }
+
+    public interface IFastSerializationTypeSurrogate
+    {
+        bool SupportsType(Type type);
+        void Serialize(SerializationWriter writer, object value);
+        object Deserialize(SerializationReader reader, Type type);
+    }
+
+    public interface IWTSWebServicesCommonBinarySerialization
+    {
+        byte[] GetBinarySerialization();
+        byte[] GetBinarySerialization(SerializationWriter writer);
+        void LoadBinarySerialization(byte[] data);
+        void LoadBinarySerialization(SerializationReader reader);
+    }
+
+    /// <summary>
+    /// Tells the server what hash code algorithm to use when calculating the hash code.
+    /// </summary>
+    public enum QuoteHashCodeType
+    {
+        UnitConfiguration,
+        UnitDrawingWithMD5SettingOn,   //CP/MP & PP Editor
+        UnitDrawingWithMD5SettingOff,  //PP Editor
+        LineItemMasterHashes,   //Or LineItemMasterStuff
+        LineItemBOM,   //for Test Coverage
+        /// <summary>
+        /// This value is for creating testing data with a customized milestone. It is not recommended for other uses.
+        /// </summary>
+        CustomMD5,
+        /// <summary>
+        /// This value is for creating testing data with a backward-compatible customized milestone. It is not recommended for other uses.
+        /// </summary>
+        CustomOriginallySHA512
+    }
+
+    public enum QuoteHashCodeTypeVersion
+    {
+        /// <summary>
+        /// Legacy is 0 and UTF8 is 1, by position.
+        /// </summary>
+        Legacy,
+        UTF8,
+    }
+
+    public static class QuoteHashTypeStatic
+    {
+        internal const WeltaRia.WebCommon.Encryption.Hash.Provider FormerlySHA512HashProvider = WeltaRia.WebCommon.Encryption.Hash.Provider.MD5;
+
+        /// <summary>
+        /// A const is copied into referencing assemblies at compile time, so a change reaches them
+        /// only after they are rebuilt.
+        /// </summary>
+        public const QuoteHashCodeTypeVersion LatestHashTypeVersion = QuoteHashCodeTypeVersion.UTF8;
+
+        internal const WeltaRia.WebCommon.Encryption.Hash.Provider StockUnitHashCodeProvider = WeltaRia.WebCommon.Encryption.Hash.Provider.MD5;
+
+        /// <summary>
+        /// error is true, so any reference to this member fails to compile.
+        /// </summary>
+        [Obsolete("The boneyard feature has been removed.", true)]
+        internal const WeltaRia.WebCommon.Encryption.Hash.Provider BoneyardHashCodeProvider = WeltaRia.WebCommon.Encryption.Hash.Provider.MD5;
+    }
+
+    /// <summary>
+    /// Identifies the type of brand Paradigm Plus version database info (quote print headers, etc.).
+    /// </summary>
+    public enum BrandedParadigmPlusDatabaseInfoType : int
+    {
+        /// <summary>
+        /// Later members are numbered by position from 1: Template = 1, MullValues = 10.
+        /// </summary>
+        None = 0,
+        Template,
+        GrilleAppQnA,
+        WindowQnA,
+        WrappingQnA,
+        WindowSetDimensionBackendNames,
+        WindowDimensionBackendNames,
+        WindowSetDimensionDisplayName,
+        WindowDimensionDisplayName,
+        MullAnswers,
+        MullValues
+    }
+
+    /// <summary>
+    /// Identifies where the BrandParadigmPlusVersionDatabaseInfo creation method was called.
+    /// </summary>
+    public enum BrandParadigmPlusVersionDatabaseInfoContext : int
+    {
+        Server = 0,
+        Client = 1,
+        WebService = 2
+    }
+
+
+}//namespace

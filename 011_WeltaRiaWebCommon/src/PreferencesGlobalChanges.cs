@@ -1,0 +1,24 @@
+using System;
+using System.Runtime.Serialization;
+
+namespace WeltaRia.WebCommon
+{
+    /// <summary>
+    /// Preferences and global changes for one configurator. Each has its own last-updated time, so
+    /// the two can sync independently.
+    /// </summary>
+    [Serializable, DataContract ]
+    public class PreferencesGlobalChanges
+    {
+        [DataMember]
+        public Guid ConfiguratorID;
+        [DataMember]
+        public string Preferences;
+        [DataMember]
+        public string GlobalChanges;
+        [DataMember]
+        public DateTime PreferencesLastUpdated;
+        [DataMember]
+        public DateTime GlobalChangesLastUpdated;
+    }
+}

@@ -1,0 +1,13 @@
+using System.Collections.Generic;
+
+namespace WeltaRia.WebCommon
+{
+  public class ReportList : List<Report>
+  {
+    public ReportList()
+      : base()
+    {
+    }
+
+  }
+}

@@ -1,0 +1,38 @@
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>
+    /// Enum representing the context that this configurator is being used in
+    /// </summary>
+    public enum ConfigurationSessionContexts
+    {
+        /// <summary>
+        /// New Window(s) or mulled unit
+        /// </summary>
+        NewLine = 0,
+        /// <summary>
+        /// Existing line editing
+        /// </summary>
+        EditLine = 1,
+        /// <summary>
+        /// The Current unit is selected along with any units that are being "follow" selected
+        /// </summary>
+        SubconfiguratorForSelected = 2,
+        /// <summary>
+        /// Called from within the context of a mulled unit including the window before being added to the mull
+        /// </summary>
+        SubconfiguratorForMulledUnit = 3,
+        /// <summary>
+        /// Called from within the context of replacing a mull window group with a new product that does not make it a factory mull unit
+        /// </summary>
+        SubconfiguratorForMullWindowGroup = 4,
+        /// <summary>
+        /// Called from within the context of a mulled unit where the tree does not get refreshed and refreshed quantities are not carried over from the previous configuration
+        /// </summary>
+        ChangeToSimilarProduct = 5,
+        /// <summary>
+        /// Every member has an explicit value, because the int is written into saved session state.
+        /// Existing numbers must never change.
+        /// </summary>
+        BuildFromAssessment = 6
+    }
+}

@@ -1,0 +1,15 @@
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>
+    /// Members have implicit values starting at 0, so inserting one shifts every value after it.
+    /// </summary>
+    public enum CurrentConfiguratorState
+    {
+        ProductSelectionForNewLine,
+        ProductSelectionForMulledUnit,
+        ProductSelectionForChange,
+        DEC,
+        SelectPart,
+        NomenclatureSelection
+    }
+}

@@ -1,0 +1,11 @@
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>
+    /// Standard is 0 and so is the default.
+    /// </summary>
+    public enum EUnitType
+    {
+        Standard,
+        Custom
+    }
+}

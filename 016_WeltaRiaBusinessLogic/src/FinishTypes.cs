@@ -1,0 +1,20 @@
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>
+    /// FinishAndExit - Finish and exit.
+    /// FinishAndNew - Finish and new.
+    /// FinishAndCopy - Finish and copy.
+    /// FinishAndNext - Finish and next.
+    /// </summary>
+    public enum FinishTypes
+    {
+        /// <summary>
+        /// FinishAndNew and FinishAndCopy also appear in PerformanceSessionInitType and
+        /// RecordedActions, but with different numbers there.
+        /// </summary>
+        FinishAndExit,//finish and exit the configurator
+        FinishAndNew, //finish and continue with a new configuration
+        FinishAndCopy,//finish and copy to create a new configuration based off the prexisting unit
+        FinishAndNext //Will Select the next non handled unit and enter the configurator for it
+    }
+}

@@ -1,0 +1,27 @@
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>
+    /// Enum to determine hardcodeded image type.
+    /// </summary>
+    public enum HardcodedImageType
+    {
+        /// <summary>
+        /// None is 0 and means no hardcoded image.
+        /// </summary>
+        None,
+        MissingImage,
+        NoImageProduct,
+        NoImageFolder,
+        AlignedWith,
+        CommonFrame,
+        FactoryMull,
+        FieldMull,
+        Yes,
+        No,
+        MyFavoritesFolder,
+        LeftFacing,
+        RightFacing,
+        GrowAsNeeded,
+        KeepSize
+    }
+}

@@ -1,0 +1,21 @@
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>
+    /// Enum result of question mapping
+    /// </summary>
+    public enum MappingResults
+    {
+        /// <summary>
+        /// Nothing was mapped.
+        /// </summary>
+        NotMapped,
+        /// <summary>
+        /// Field names were mapped, not values.
+        /// </summary>
+        NameMapped,
+        /// <summary>
+        /// Both field names and values were mapped.
+        /// </summary>
+        NameAndValueMapped
+    }
+}

@@ -1,0 +1,127 @@
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>
+    /// Defines different types of question classes.
+    /// </summary>
+    public enum QuestionClass
+    {
+        /// <summary>
+        /// Not set.
+        /// </summary>
+        NotSet = 0,
+        /// <summary>
+        /// Window group dimension.
+        /// </summary>
+        WindowGroupDimension = 100,
+        /// <summary>
+        /// Window group sizing.
+        /// </summary>
+        WindowGroupSizing = 101,
+        /// <summary>
+        /// Window group tipto tip.
+        /// </summary>
+        WindowGroupTipToTipMeasurementEntryType = 102,
+        /// <summary>
+        /// Values are grouped by hundreds, one group per question area: 100 window group, 200
+        /// window set, 300 window, and so on. A new member should take the next free number in its
+        /// group.
+        /// </summary>
+        WindowGroupTipToTipDisplayOnly = 103,
+        WindowGroupTipToTipDimension = 104,
+
+        /// <summary>
+        /// Windowset dimension.
+        /// </summary>
+        WindowSetDimension = 200,
+        /// <summary>
+        /// Windowset facing.
+        /// </summary>
+        WindowSetFacing = 201,
+        /// <summary>
+        /// Windowset sizing.
+        /// </summary>
+        WindowSetSizing = 202,
+        /// <summary>
+        /// Windowset tipto tip.
+        /// </summary>
+        WindowSetTipToTipMeasurementEntryType = 203,
+        /// <summary>
+        /// Explicit numbers in each group let a member be added without shifting the others.
+        /// </summary>
+        WindowSetTipToTipDimension = 204,
+        WindowSetTipToTipDimensionDisplayOnly = 205,
+        WindowSetStartX = 206,
+        WindowSetStartXOverride = 207,
+        WindowSetStartY = 208,
+        WindowSetStartYOverride = 209,
+        WindowSetEndX = 210,
+        WindowSetEndY = 211,
+
+        /// <summary>
+        /// Window question.
+        /// </summary>
+        WindowQuestion = 300,
+        WindowDimension = 301,
+        WindowCommonQuestion = 302,
+        WindowCommonDimension = 303,
+        WindowGrilleType = 304,
+        WindowGrillePattern = 305,
+        WindowGrilleTypeQuestion = 306,
+        WindowGrillePatternQuestion = 307,
+        WindowFacing = 308,
+        WindowGrilleConnectionPoints = 309,
+        WindowStartX = 310,
+        WindowAppliedImage = 311,
+
+        /// <summary>
+        /// Common question
+        /// </summary>
+        CommonQuestion = 400,
+        CommonDimension = 401,
+        CommonGrilleType = 402,
+        CommonGrilleTypeQuestion = 403,
+        CommonGrillePattern = 404,
+        CommonGrillePatternQuestion = 405,
+
+        /// <summary>
+        /// Search options
+        /// </summary>
+        Brand = 500,
+        WindowTreeNode = 501,
+        PartTreeNode = 502,
+        LayoutQuestion = 503,
+        NomenclatureOrBrands = 504,
+        MyFavorite = 505,
+        ApplyLineDefaults = 506,
+
+        /// <summary>
+        /// Mull
+        /// </summary>
+        MullType = 600,
+        MullOption = 601,
+        MullValue = 602,
+        MullCustomValue = 603,
+        MullMirror = 604,
+        MullExtensibleQuestion = 605,
+
+        /// <summary>
+        /// IsSpecialOrder takes 700 and shares the 700 group with the shipping members.
+        /// </summary>
+        IsSpecialOrder = 700,
+        /// <summary>
+        /// Shipping
+        /// </summary>
+        WrappingQuestion = 701,
+        RoomComment = 702,
+        ProductMatches = 703,
+        IsSpecialOrderNotes = 704,
+
+        /// <summary>
+        /// NonemclatureBrandFilter is the only member in the 800 group.
+        /// </summary>
+        NonemclatureBrandFilter = 800,
+        
+        StackingType = 900,
+        CenterStacked= 901
+    }
+}

@@ -1,0 +1,12 @@
+namespace WeltaRia.BusinessLogic
+{
+    public enum WideType
+    {
+        /// <summary>
+        /// Match is 0 and so is the default.
+        /// </summary>
+        Match,
+        Custom,
+        OneWide
+    }
+}

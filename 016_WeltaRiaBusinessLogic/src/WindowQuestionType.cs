@@ -1,0 +1,29 @@
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>
+    /// Window question type.
+    /// </summary>
+    public enum WindowQuestionType
+    {
+        /// <summary>
+        /// Values are implicit, so adding a member in the middle renumbers every member after it.
+        /// </summary>
+        Dimension,
+        Question,
+        Mirror,
+        StandardCustom,
+        ApplyStandard,
+        StatusStandard,
+        GrilleApp,
+        GrilleAppQuestion,
+        GrillePattern,
+        GrillePatternQuestion,
+        GrilleConnectionPoints,
+        Facing,
+        StartX,
+        CommonDimension,
+        CommonQuestion,
+        ApplyImage,
+        ResetAppliedImage
+    }
+}

@@ -1,0 +1,27 @@
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>
+    /// Window Set Question Enum
+    /// </summary>
+    public enum WindowSetQuestionEnum
+    {
+
+        /// <summary>
+        /// Values run from 0 through 13, with EndY as 13.
+        /// </summary>
+        Dimension = 0,
+        Facing,
+        Sizing,
+        StatusStandard,
+        ApplyStandard,
+        TipToTip,
+        TipToTipDimension,
+        StartX,
+        StartXOverRide,
+        StartY,
+        StartYOverRide,
+        TipToTipDisplayOnly,
+        EndX,
+        EndY
+    }
+}

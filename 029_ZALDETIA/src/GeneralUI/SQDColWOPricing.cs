@@ -1,0 +1,66 @@
+using System;
+using System.Windows.Forms;
+using ZALDETIA.CommonLibrary.Quotation;
+using ZALDETIA.CommonLibrary;
+
+namespace ZALDETIA.GeneralUI
+{
+    /// <summary>
+    /// Read-only icon column flagging lines whose work order pricing changed.
+    /// </summary>
+    public class SQDColWOPricing : SelectedQuoteData
+    {
+        private DataGridViewImageColumn column;
+        public SQDColWOPricing()
+        {
+            this.column = new DataGridViewImageColumn();
+            this.column.Name = "columnWOPricing";
+            this.column.Width = 75;
+
+            this.cDataField = new DataGridViewColumn[] { column };
+            this.ReadOnly = true;
+            this.Visible = true;
+            this.AllowNull = true;
+            this.InputWindow = null;
+            this.Name = GeneralUIResources.Strings.WOPricing;
+            this.Level = SelectedQuoteLevel.LineItem;
+            InitializeComponent();
+        }
+
+        public override void LoadData(System.Windows.Forms.DataGridViewRow r, clsLineItem oUnselLI, clsLineItem oSelLI)
+        {
+            if (oSelLI.WorkOrderPricingAdjusted == true)
+            {
+                // The icon is scaled to 16x16. The tooltip is set only for flagged lines.
+                r.Cells[this.DataFieldColumn.Name].Value = new System.Drawing.Bitmap(Properties.Resources.XPMfgStatusUnkown.ToBitmap(), 16, 16);
+                r.Cells[this.DataFieldColumn.Name].ToolTipText = "Work Order Pricing on one or more of the work orders associated with this return line has changed.";
+            }
+            else
+            {
+                // Alternating colors
+                if (r.Index % 2 == 1)
+                {
+                    r.Cells[this.DataFieldColumn.Name].Value = new System.Drawing.Bitmap(Properties.Resources.XPBlankPaleGreen, 16, 16);
+                }
+                else
+                {
+                    r.Cells[this.DataFieldColumn.Name].Value = new System.Drawing.Bitmap(Properties.Resources.XPBlank.ToBitmap(), 16, 16);
+                }
+            }
+
+        }
+
+        #region Winforms Designer
+        public override void InitializeComponent()
+        {
+            base.InitializeComponent();
+            // 
+            // DataFieldColumn
+            // 
+            this.DataFieldColumn.ReadOnly = this.ReadOnly;
+            this.DataFieldColumn.Visible = this.Visible;
+            this.DataFieldColumn.HeaderText = this.Name;
+        }
+        #endregion
+    }
+}

@@ -1,0 +1,10 @@
+namespace ZALDETIA.GeneralUI {
+    /// <summary>
+    /// NotSpecified is the default value when no special workflow applies.
+    /// </summary>
+    public enum SelectedQuoteDataWorkFlows { 
+        NotSpecified,
+        TemplateOptionLineItemMaster,
+        
+    }
+}

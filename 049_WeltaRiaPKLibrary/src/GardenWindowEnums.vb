@@ -1,0 +1,30 @@
+#Region "Garden Window Enumerations"
+''' <summary>
+''' KeepSize is 0, so it is the default for GardenWindowCalculationOptions.
+''' </summary>
+Public Enum KeepGrowOptions As Integer
+    KeepSize = 0
+    GrowSize = 1
+End Enum
+#End Region
+#Region "Garden Window Parametric Properties Enumerations"
+''' <summary>
+''' Values run from 0 without gaps, so GardenWindowSlope is 11. Inserting a member shifts every
+''' later number.
+''' </summary>
+Public Enum StandardGardenWindowProperties
+    NumberWide = 0
+    OverallFrameWidth
+    OverallFrameHeight
+    OverallFlankerWidth
+    FlankerUnitsFrameWidth
+    FlankerUnitsFrameHeight
+    FlankerShortSideHeight
+    CenterUnitsFrameWidth
+    CenterUnitsFrameHeight
+    TransomCenterUnitFrameHeight
+    TransomCenterUnitFrameWidth
+    GardenWindowSlope
+End Enum
+
+#End Region

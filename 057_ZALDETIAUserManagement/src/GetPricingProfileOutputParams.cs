@@ -1,0 +1,82 @@
+using System.Globalization;
+using System.Text;
+using System.Xml;
+using ZALDETIA.CommonLibrary;
+using ZALDETIA.CommonLibrary.Preferences;
+
+namespace ZALDETIA.UserManagement
+{
+  /// <summary>
+  /// Response that holds a single pricing profile. The constructor makes one so serialization does
+  /// not dereference null.
+  /// </summary>
+  public class GetPricingProfileOutputParams
+  {
+    public const string SerializationName = "GetPricingProfileOutputParams";
+    public const int SerializationVersion = 1;
+
+    public PricingProfile PricingProfile { get; set; }
+
+    public GetPricingProfileOutputParams()
+    {
+      PricingProfile = new PricingProfile();
+    }
+
+    /// <summary>
+    /// Returns serialization of current object.
+    /// </summary>
+    public string GetSerialization()
+    {
+      // create and initialize a StringBuilder object
+      XmlWriterSettings settings = XmlSettingHelper.GetSettings();
+      StringBuilder stringBuilder = new StringBuilder();
+      var currentCulture = CultureInfo.InvariantCulture;
+
+      // create and atatch an XmlWriter to the StringBuilder
+      using (XmlWriter writer = XmlWriter.Create(stringBuilder, settings))
+      {
+        writer.WriteStartElement(SerializationName);
+        // Both flags are false here, as in the Update and Add inputs; their meaning is defined by
+        // PricingProfile.
+        PricingProfile.GetSerialization(writer, false, false);
+
+        // close out our xml tag and return
+        writer.WriteEndElement();
+      }
+
+      return stringBuilder.ToString();
+    }
+
+    /// <summary>
+    /// Loads an object using a serialized header.
+    /// </summary>
+    public void LoadSerialization(string xml)
+    {
+      if (string.IsNullOrEmpty(xml))
+        return;
+
+      XmlDocument xd = new XmlDocument();
+      xd.LoadXml(xml);
+      LoadSerialization(xd.DocumentElement);
+    }
+
+    /// <summary>
+    /// Loads an object from using an object's serialization.
+    /// </summary>
+    public void LoadSerialization(XmlNode rootNode)
+    {
+      // make sure we have an XML document to parse
+      if (rootNode == null)
+        return;
+
+      // declare our local variables
+      var currentCulture = CultureInfo.InvariantCulture;
+
+      // Every child node is handed to PricingProfile, with no filtering by name or node type.
+      foreach (XmlNode node in rootNode.ChildNodes)
+      {
+        PricingProfile.LoadSerialization(node);
+      }
+    }
+  }
+}

@@ -1,0 +1,51 @@
+using System;
+using System.Collections;
+using ZALDETIA.User;
+using ZALDETIA.CommonLibrary;
+namespace WeltaRia
+{
+	/// <summary>
+	/// Summary description for WorkStationWindow.
+	/// </summary>
+	public abstract class AWorkStationWindow : MarshalByRefObject
+	{
+        #region virtual properties
+		//Manufactruing Fields
+		public abstract ArrayList MBomParts{get; set;}
+		public abstract ClientInfo clientInfo {get; set;}
+		public abstract ArrayList Instructions{get; set;}
+		public abstract string OrderNumber{get; set;}
+		public abstract string ReportField1{get; set;}
+		public abstract string ReportField2{get; set;}
+		public abstract string ReportField3{get; set;}
+		public abstract string ReportField4{get; set;}
+		/// <summary>
+		/// This type has CapacityUsed but no MaxCapacity, and holds a Window where the mull group
+		/// type holds a MullGroup.
+		/// </summary>
+		public abstract int CapacityUsed{get; set;}
+		public abstract string Name{get; set;}
+		public abstract ArrayList BOM{get; set;}
+		public abstract AWindow Window{get; set;}
+		public abstract MIREVELLibrary LibraryObject{get; set;}
+        #endregion virtual properties
+        public abstract void TransferSortLogic();
+        /// <summary>
+        /// Keeps the remoted object alive without a lease
+        /// </summary>
+        /// <returns></returns>
+        public override object InitializeLifetimeService()
+        {
+            // A null lease keeps the instance alive until disconnected or its application domain
+            // unloads.
+            return null;
+        }
+        /// <summary>
+        /// Releases nothing
+        /// </summary>
+        public void Dispose()
+        {
+
+        }
+    }
+}

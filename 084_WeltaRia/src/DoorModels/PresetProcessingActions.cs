@@ -1,0 +1,18 @@
+using System;
+
+namespace WeltaRia.DoorModels
+{
+    /// <summary>
+    /// Values are single bits, so actions can be combined with | and tested one by one. None is the
+    /// empty set.
+    /// </summary>
+    [Flags]
+    public enum PresetProcessingActions
+    {
+        None = 0,
+        SetCurrentAnswer = 1 << 0,
+        LockQuestion = 1 << 1,
+        HideOtherAnswers = 1 << 2,
+        SetCurrentFreeTextOnly = 1 << 3
+    }
+}

@@ -1,0 +1,33 @@
+using System.Collections.Generic;
+using System.Xml.XPath;
+using ZALDETIA.DataAccessInterface;
+using ZALDETIA.TraceTool;
+using ZALDETIA.UserManagement.BusinessLogic;
+using ZALDETIA.DataAccessMethods;
+
+namespace WeltaRia
+{
+    /// <summary>
+    /// List of QASnapshots
+    /// </summary>
+    public class QASnapshotList : List<QASnapshot>
+    {
+        public QASnapshotList()
+            : base()
+        {
+
+        }
+
+        public QASnapshotList(int capacity)
+            : base(capacity)
+        {
+
+        }
+
+        public QASnapshotList(IEnumerable<QASnapshot> collection)
+            : base(collection)
+        {
+
+        }
+    }
+}

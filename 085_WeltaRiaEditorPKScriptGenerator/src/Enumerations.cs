@@ -1,0 +1,361 @@
+using System;
+
+namespace WeltaRiaEditor.PKScriptGenerator
+{
+    /// <summary>
+    /// Kinds of script component the generator can emit; internal to this assembly.
+    /// </summary>
+    internal enum ScriptComponentTypes
+    {
+        NotSet = 0,
+        Subroutine,
+        Function,
+        Class,
+        Region,
+        Import
+    }
+
+    public enum SimpleRuleQuestionTypes
+    {
+        NotSet = 0,
+        WindowQuestion,
+        WrappingQuestion,
+        GrilleAppQuestion,
+        GrilleApp,
+        GrillePattern,
+        WindowDimension,
+        TargetAssembly,
+        TargetPart,
+        TargetBaseUnit
+    }
+
+    /// <summary>
+    /// The numbers are stored and compared as ints, so add new members only at the end and never
+    /// reorder.
+    /// </summary>
+    public enum SimpleRuleTypes
+    {
+        NotSet = 0,
+        WindowQAFilter,
+        WrappingQAFilter,
+        WindowQADefault,
+        WindowTransform,
+        WrappingQADefault,
+        GrilleAppQAFilter,
+        GrilleAppQADefault,
+        GrilleAppAndPatternFilter,
+        Pricing,
+        SwitchPriceBook,
+        WindowAssemblyExclusion,
+        WrappingAssemblyExclusion,
+        WindowAssmInstrExclusion,
+        WrappingAssmInstrExclusion,
+        WindowPartExclusion,
+        WrappingPartExclusion,
+        WindowPartInstrExclusion,
+        WrappingPartInstrExclusion,
+        WindowRoutingCodeExclusion,
+        WrappingRoutingCodeExclusion,
+        WindowAssmInstrValue,
+        WrappingAssmInstrValue,
+        WindowPartValue,
+        WrappingPartValue,
+        WindowPartCode,
+        WrappingPartCode,
+        WindowPartInstrValue,
+        WrappingPartInstrValue,
+        GrilleAppDefault,
+        GrillePatternDefault,
+        SwitchDrawingParametric,
+        SetDrawingParameterValue,
+    }
+
+    /// <summary>
+    /// These actions are used as return values for SimpleRule System objects
+    /// </summary>
+    public enum SRActions
+    {
+        None = 0,
+        Hide,
+        Show,
+        Disable,
+        Enable,
+        ShowAndDisable,
+        ShowAndEnable,
+        Set,
+        PlusEquals,
+        TimesEquals,
+        GoTo,
+        And,
+        Custom,
+        ConcatenateA2B,
+        ConcatenateB2A,
+        Or,
+        MinusEquals,
+        DivideEquals,
+
+        SetQuantity,
+        PlusQuantity,
+        MinusQuantity,
+        TimesQuantity,
+        DivideQuantity,
+
+        SetItemNumber,
+
+        RunCustAction
+    }
+
+    public enum ShapeGroups
+    {
+        NotSpecified = 0,
+        Radius,
+        Polygon,
+        PolygonNotRectangle
+    }
+
+    public enum QuestionConditionTypes
+    {
+        NotSpecified = 0,
+        MultiChoiceAnswer,
+        FreeText,
+        FreeNumeric
+    }
+
+    public enum CustomFunctionTypes
+    {
+        NotSet = 0,
+        QACondition,
+        QAAction,
+        PricingCondition,
+        PricingValue,
+        BOMCondition,
+        BOMValue,
+        PricingAction
+    }
+
+    public enum PriceModTypes
+    {
+        NotSet = 0,
+        PerWrapping,
+        PerUnit,
+        PerContinuousMull,
+        PerUnitToUnitMull,
+        PerGlass,
+        PerSlab,
+        PerMull,
+        PerIntermediateStile,
+        PerIntermediateRail,
+        PerStile,
+        PerRail,
+        PerWoodPanel
+    }
+
+    public enum PriceModProperties
+    {
+        Value = 0,
+        Quantity,
+        ItemNumber
+    }
+
+    public enum RoundingDirections
+    {
+        None = 0,
+        Nearest,
+        Up,
+        Down
+    }
+
+    /// <summary>
+    /// Each member carries two operator spellings: the first shown in the editor and the second
+    /// used in generated code, for example "&lt;&gt;" and "!=".
+    /// </summary>
+    public enum ConditionTypes
+    {
+        /// <summary>
+        /// NotSpecified maps to empty strings and so gives no operator in either form.
+        /// </summary>
+        [ConditionTypeDescriptor("", "")]
+        NotSpecified = 0,
+
+        [ConditionTypeDescriptor("=", "==")]
+        Equal,
+
+        [ConditionTypeDescriptor("<>", "!=")]
+        NotEqual,
+
+        [ConditionTypeDescriptor(">", ">")]
+        GreaterThan,
+
+        [ConditionTypeDescriptor(">=", ">=")]
+        GreaterThanOrEqual,
+
+        [ConditionTypeDescriptor("<", "<")]
+        LessThan,
+
+        [ConditionTypeDescriptor("<=", "<=")]
+        LessThanOrEqual
+    }
+
+    public enum DrawingRuleTypes
+    {
+        NotSpecified = 0,
+
+        /// <summary>
+        /// The two obsolete members stay in place so that SetParameterValue and SetParametric keep
+        /// the numbers 3 and 4.
+        /// </summary>
+        [ObsoleteAttribute("Not Used")]
+        StandardOffset,
+
+        [ObsoleteAttribute("Not Used")]
+        CustomOffset,
+
+        SetParameterValue,
+        SetParametric
+    }
+
+    public enum DrawingOffsetTypeCatagories
+    {
+        NotSpecified = 0,
+
+        GlassOffset,
+
+        DLOOffset,
+
+        AdditionDetailOffset,
+
+        PrefitOffset,
+
+        EntryDoorOffset
+    }
+
+    [ObsoleteAttribute("The standard offset drawing rule type is not used.")]
+    public enum StandardDrawingOffsetTypes
+    {
+        NotSpecified = 0,
+        LeftSide,
+        RightSide,
+        Head,
+        Sill
+    }
+
+    public enum ParametricParameterValueTypes
+    {
+        NotSpecified = 0,
+        StringValue,
+        NumericValue
+    }
+
+    public enum CustomSizings
+    {
+        NotSpecified = 0,
+        None,
+        CustomWidth,
+        CustomHeight,
+        CustomBoth
+    }
+
+    public enum PricingVariableDimensions
+    {
+        NotSet = 0,
+        Frame,
+        Glass,
+        RoughOpening,
+        Wrapping,
+        WindowGroup,
+        SubUnit
+    }
+
+    public enum PricingVariableVariables
+    {
+        NotSet = 0,
+        UnitedInch,
+        Area,
+        PerimeterLineal,
+        PerimeterRadius,
+        UnitedInchRadius
+    }
+
+    public enum PricingLookupTypes
+    {
+        NotSet = 0,
+        Dimension,
+        Attribute,
+        Range
+    }
+
+    public enum PricingLookupQuestionTypes
+    {
+        NotSet = 0,
+        SimpleRuleQuestion,
+        Template,
+        MullValue,
+        GrilleApp,
+        GrillePattern,
+        PricingLookup
+    }
+
+    public enum PricingStandardVariables
+    {
+        NotSet = 0,
+        FrameWidth,
+        FrameHeight,
+        GlassWidth,
+        GlassHeight,
+        ROHeight,
+        ROWidth,
+        CallWidth,
+        CallHeight,
+        TotalLites,
+        RectangleLites,
+        RadiusLites,
+        SpokeLites,
+        GothicLites,
+        SpiderLites,
+        MullThickness,
+        WindowGroupHeight,
+        WindowGroupWidth,
+        SubUnitHeight,
+        SubUnitWidth,
+        SubUnitFace
+    }
+
+    public enum PricingDimLookupRoundingOrders
+    {
+        NotSet = 0,
+        WidthTotal,
+        HeightWidthBoth,
+        WidthHeightBoth,
+        WidthBoth,
+        HeightBoth,
+        InterpolateWidthAndHeight
+    }
+
+    /// <summary>
+    /// The value 3 is skipped: GrilleApp is 4, so GrillePattern through TableLookup are 5 to 8. A
+    /// stored 3 casts to an undefined value.
+    /// </summary>
+    public enum BOMLookupColumnTypes
+    {
+        NotSet = 0,
+        SimpleRuleQuestion,
+        Template,
+        GrilleApp = 4,
+        GrillePattern,
+        Dimension,
+        SecondaryTarget,
+        TableLookup
+    }
+
+    /// <summary>
+    /// Same values as PricingLookupTypes; the loaders use Attribute, not NotSet, when the column is
+    /// NULL.
+    /// </summary>
+    public enum BOMLookupTableTypes
+    {
+        NotSet = 0,
+        Dimension,
+        Attribute,
+        Range
+    }
+}

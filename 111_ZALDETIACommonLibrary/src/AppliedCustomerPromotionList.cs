@@ -1,0 +1,78 @@
+using System.Collections.Generic;
+using System.Text;
+using System.Xml;
+
+namespace ZALDETIA.CommonLibrary
+{
+    /// <summary>
+    /// This takes adds methods to the list of AppliedCustPromos to
+    /// serialize/deserialize it.
+    /// </summary>
+    public class AppliedCustomerPromotionList : List<AppliedCustomerPromotion>
+    {
+        /// <summary>
+        /// The copy holds the same element objects as this list, so changing an element of the
+        /// result also changes this list.
+        /// </summary>
+        public AppliedCustomerPromotionList Clone()
+        {
+            AppliedCustomerPromotionList returnList = new AppliedCustomerPromotionList();
+            foreach (AppliedCustomerPromotion appliedCustomerPromotion in this)
+            {
+                // Only description, dates, savings and translations are copied onto this new
+                // object; PromotionID and the tiered fields are not.
+                AppliedCustomerPromotion rtnAppliedCustomerPromotion = new AppliedCustomerPromotion();
+                rtnAppliedCustomerPromotion.DefaultDescription = appliedCustomerPromotion.DefaultDescription;
+                rtnAppliedCustomerPromotion.StartDate = appliedCustomerPromotion.StartDate;
+                rtnAppliedCustomerPromotion.EndDate = appliedCustomerPromotion.EndDate;
+                rtnAppliedCustomerPromotion.Savings = appliedCustomerPromotion.Savings;
+                rtnAppliedCustomerPromotion.TranslatedDescriptions = new Dictionary<int, string>();
+                foreach (int lcid in appliedCustomerPromotion.TranslatedDescriptions.Keys)
+                {
+                    rtnAppliedCustomerPromotion.TranslatedDescriptions.Add(lcid, appliedCustomerPromotion.TranslatedDescriptions[lcid]);
+                }
+                returnList.Add(appliedCustomerPromotion);
+            }
+            return returnList;
+        }
+
+        /// <summary>
+        /// Construct the XML serialization for this list of AppliedCustomerPromotion objects.
+        /// </summary>
+        /// <returns>A string of the XML serialization for this AppliedCustomerPromotionList</returns>
+        public string GetSerialization()
+        {
+            StringBuilder sb = new StringBuilder();
+            // Each promotion's XML is inserted with WriteRaw, so it is not escaped again and must
+            // already be well-formed.
+            XmlWriter textWriter = XmlWriter.Create(sb, XmlSettingHelper.GetSettings());
+            textWriter.WriteStartElement("AppliedCustomerPromotionList");
+            foreach (AppliedCustomerPromotion acp in this)
+            {
+                textWriter.WriteRaw(acp.GetSerialization());
+            }
+            textWriter.WriteEndElement();
+            textWriter.Flush();
+            textWriter.Close();
+
+            return sb.ToString();
+        }
+
+        /// <summary>
+        /// Load the list of AppliedCustomerPromotion objects from an XML node 
+        /// containing child AppliedCustomerPromotion nodes.
+        /// </summary>
+        /// <param name="rootNode">The node in which to search for AppliedCustomerPromotion nodes</param>
+        public void LoadSerialization(XmlNode rootNode)
+        {
+            // Every child node is loaded as a promotion, including comments or whitespace nodes if
+            // the document keeps them.
+            foreach (XmlNode acp in rootNode.ChildNodes)
+            {
+                AppliedCustomerPromotion appliedCustomerPromotion = new AppliedCustomerPromotion();
+                appliedCustomerPromotion.LoadSerialization(acp);
+                this.Add(appliedCustomerPromotion);
+            }
+        }
+    }
+}

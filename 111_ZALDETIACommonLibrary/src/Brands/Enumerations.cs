@@ -1,0 +1,35 @@
+namespace ZALDETIA.CommonLibrary.Brands
+{
+    /// <summary>
+    /// 0 is Unknown, so a status that was never set is not read as Active.
+    /// </summary>
+    public enum BrandStatus
+    {
+        Unknown = 0,
+        Active = 1,
+        Inactive = 2,
+        Deleted = 3,
+        InactiveInApplicationActiveInUpgrader = 4
+    }
+
+    /// <summary>
+    /// UserAndClient is 3, which equals Client plus User.
+    /// </summary>
+    public enum BrandFilterType
+    {
+        None = 0,
+        Client = 1,
+        User = 2,
+        UserAndClient = 3
+    }
+
+    /// <summary>
+    /// NotFound is 0 and so is the default.
+    /// </summary>
+    public enum BrandDatabaseType
+    {
+        NotFound = 0,
+        Access = 1,
+        SqlLite = 2
+    }
+}

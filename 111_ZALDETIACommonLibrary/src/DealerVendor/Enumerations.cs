@@ -1,0 +1,20 @@
+namespace ZALDETIA.CommonLibrary.DealerVendor
+{
+    /// <summary>
+    /// Active is 0, so the default value is Active.
+    /// </summary>
+    public enum DealerVendorStatus
+    {
+        Active = 0,
+        InActive = 1
+    }
+
+    public enum DealerVendorType
+    {
+        /// <summary>
+        /// FENMERO is 0, so the default vendor type is FENMERO.
+        /// </summary>
+        FENMERO = 0,
+        Other = 1
+    }
+}

@@ -1,0 +1,17 @@
+using Microsoft.VisualBasic;
+using RenderControl;
+using System.Data.SqlClient;
+using ZALDETIA.CommonLibrary;
+
+namespace ZALDETIA.CommonLibrary
+{
+    /// <summary>
+    /// NoPreference lets the source return whichever format it holds.
+    /// </summary>
+    public enum DesiredUnitConfigurationFormat
+    {
+        Native,
+        XML,
+        NoPreference
+    }
+}

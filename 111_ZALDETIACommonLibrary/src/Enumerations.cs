@@ -1,0 +1,444 @@
+using System;
+
+
+namespace ZALDETIA.CommonLibrary
+{
+    /// <summary>
+    /// Members have no explicit values, so each takes its position as its number; insert new
+    /// actions only at the end or stored and compared values shift.
+    /// </summary>
+    public enum ServerProcessingAuditAction
+    {
+        BeginQueueSave,
+        QueueSaveError,
+        EndQueueSave,
+        BeginAutoSave,
+        AutoSaveError,
+        EndAutoSave,
+        BeginCertify,
+        CertifyError,
+        EndCerify,
+        BeginLeadTime,
+        LeadTimeError,
+        EndLeadTime,
+        BeginOrder,
+        OrderError,
+        EndOrder,
+        GeneralError,
+        Unknown,
+        InvalidQuote,
+        BeginFaxXmlCreation,
+        FaxXmlCreationError,
+        EndFaxXmlCrreation,
+        BeginWorkOrderCreation,
+        WorkOrderCreationError,
+        EndWorkOrderCreation,
+        BeginBooking,
+        BookingError,
+        EndBooking,
+        WorkOrderNumberAssignment,
+        BeginPrinting,
+        PrintError,
+        EndPrinting,
+        BeginImportQueue,
+        ImportQueueError,
+        EndImportQueue,
+        All,
+        BeginIntegration,
+        IntegrationError,
+        EndIntegration,
+        BeginCreateQuoteVerificationHold,
+        EndCreateQuoteVerificationHold,
+        CreateQuoteVerificationHoldError,
+        BeginMachineIntegration,
+        EndMachineIntegration,
+        MachineIntegrationError,
+        BeginBOMUpdate,
+        BOMUpdateError,
+        EndBOMUpdate,
+        BeginWorkOrderBOMProcess,
+        EndWorkOrderBOMProcess,
+        WorkOrderBOMProcessError,
+        BeginMultiSiteSync,
+        EndMultiSiteSync,
+        MultiSiteSyncError,
+        BeginSetQuoteShipDate,
+        EndSetQuoteShipDate,
+        BeginQuoteTransformation,
+        QuoteTransformationError,
+        EndQuoteTransformation,
+        BeginPKUpdate,
+        PKUpdateError,
+        EndPKUpdate,
+    }
+
+    /// <summary>
+    /// Chooses where setup charge discounts are taken from.
+    /// </summary>
+    public enum SetupChargeDiscountTypes
+    {
+        CalculatedFromLine, // Base them on a quote line
+        FromDiscountCode // Base them on the global setup charge discount code
+    }
+
+    public enum SetupChargePriceTypes
+    {
+        Qty, // Base on the number of line items
+        Flat // Base on the total price of the quote's line items
+    }
+
+    /// <summary>
+    /// Selects how a setup charge rule measures a quote; ValueIgnoreLineQty is a separate case from
+    /// Value.
+    /// </summary>
+    public enum SetupChargeRuleTypes
+    {
+        Qty,
+        Value,
+        ValueIgnoreLineQty
+    }
+
+    /// <summary>
+    /// A Bit Field enumerated type to describe shareable SQL CE databases.
+    /// </summary>
+    [Flags]
+    public enum SharedDatabasesForTerminalServices
+    {
+        /// <summary>
+        /// All is -1, so every bit is set and any flag test against it is true, including flags
+        /// added later.
+        /// </summary>
+        All = -1,
+        None = 0,
+        PK = 1,
+        Reporting = 2,
+        Parts = 4,
+        StockUnits = 8,
+        SqlToAccess = 16,
+        // Use power of 2 values for each database name 
+    }
+
+    /// <summary>
+    /// Backed by byte, so values must stay within 0 to 255.
+    /// </summary>
+    public enum ShipDateExclusionTypes : byte
+    {
+        Unknown = 0,
+        PKLeadTime = 1,
+        LaborCapacityExceeded = 2,
+        UnitCapacityExceeded = 3,
+        InsufficientInventory = 4,
+        ClientShippingCalendar = 5,
+        ShippingExclusionDate = 6,
+        MinDaysFromToday = 7,
+        MaxDaysFromToday = 8,
+        InvalidAssemblyStartDates = 9,
+        ShippingCalendarGrid = 10,
+    }
+
+    /// <summary>
+    /// Combining Certify and Order gives 3, which lets both actions through.
+    /// </summary>
+    [Flags()]
+    public enum StopTypeAllowableAction
+    {
+        None = 0,
+        Certify = 1,
+        Order = 2
+    }
+
+    public enum SpecialOrderBOMResetType
+    {
+        Keep,
+        Discard,
+        PromptWithSecurity
+    }
+
+    public enum SpecialOrderBeforePricingSetDisplayTBD
+    {
+        None,
+        DealerManufacturer,
+        CustomerDealerManufacturer
+    }
+
+    /// <summary>
+    /// Values after Active follow on from 0, so Inactive is 1, Deleted 2 and Hold 3; reordering
+    /// changes stored values.
+    /// </summary>
+    public enum StatusTypes
+    {
+        Active = 0,
+        Inactive,
+        Deleted,
+        Hold
+    }
+
+    /// <summary>
+    /// Not a flags type; each stop is a single value, unlike StopTypeAllowableAction.
+    /// </summary>
+    public enum StopTypeEnum
+    {
+        None = 0,
+        SoftStop = 1,
+        HardStop = 2,
+        DontAllowCertify = 3,
+        DontAllowOrder = 4
+    }
+
+    public enum TransactionStatuses
+    {
+        None,
+        Incomplete,
+        Processed,
+        Integrated,
+        Error
+    }
+
+    /// <summary>
+    /// Values are implicit from 0, so new types go at the end to keep existing numbers.
+    /// </summary>
+    public enum TabletQuoteType
+    {
+        NonTablet = 0,
+        Project,
+        Quote,
+        WebAPIQuote,
+        Project2,
+        Quote2,
+        ProjectForWindows,
+        QuoteForWindows,
+    }
+
+    /// <summary>
+    /// Numbered implicitly from 0; adding members in the middle renumbers every later task type.
+    /// </summary>
+    public enum TaskTypes
+    {
+        CustomMessage = 0,
+        ScheduleAppointment,
+        CompleteAppointment,
+        SetQuoteStatus,
+        PerformIntegration,
+        ManufactureLines,
+        ReceiveLines,
+        ShipLines,
+        InstallLines,
+        InvoiceLines,
+        AdvanceWorkflow,
+        StartEngineering,
+        LineItemProcess,
+        OrderOnComplete,
+        CompleteOnOrder
+    }
+
+    /// <summary>
+    /// Unit of measurement for an ElementVariance
+    /// </summary>
+    public enum UnitOfMeasurement
+    {
+        none,
+        inch
+    }
+
+    /// <summary>
+    /// Unit context for a user.  Used to determine which applications are distributed.
+    /// </summary>
+    public enum UserContexts
+    {
+        DCP = 0,
+        MCP = 1,
+        DMS = 2
+    }
+
+    public enum UserInfoTabEnum
+    {
+        General,
+        Clients,
+        Company,
+        Permissions
+    }
+
+    public enum UserTypeForReports
+    {
+        Dealer,
+        Manufacturer,
+        TwoStepper
+    }
+
+    public enum VersionType
+    {
+        Catalog,
+        CentralizedProductFilterVersion
+    }
+
+    /// <summary>
+    /// NotSet is 0, so an unassigned field reads as NotSet rather than True or False.
+    /// </summary>
+    public enum VisibleFlag
+    {
+        NotSet, // Equal to default(int)
+        True,
+        False
+    }
+
+    /// <summary>
+    /// All is -1 and so includes every workflow bit.
+    /// </summary>
+    [Flags()]
+    public enum UserConfigurationChangeWorkflows
+    {
+        All = -1,
+        None = 0,
+        GlobalChange = 1,
+        LineDefaults = 2,
+    }
+
+    public enum WPFTextAlignment
+    {
+        Left,
+        Right,
+        Center,
+        Justify,
+        FromStyle
+    }
+
+    // Values to store in the WebTemplatePart.MullingLocation column.
+    public enum FENMEROMullingLocation
+    {
+        /// <summary>
+        /// Values are chosen so Bottom plus Left would make 3; keep Right at 4.
+        /// </summary>
+        Top = 0,
+        Bottom = 1,
+        Left = 2,
+        // 3 is reserved for Bottom & Left (for possible future use).
+        Right = 4
+    }
+
+    public enum WarrantyStatus
+    {
+        InActive,   // equal to enum not initialized
+        Active
+    }
+
+    /// <summary>
+    /// Marked as flags but numbered 0, 1, 2, so Always is 0 and tests such as HasFlag(Always) are
+    /// true for every value.
+    /// </summary>
+    [Flags()]
+    public enum WhenToEnableQuoteInstallable
+    {
+        Always = 0,
+        Manufacturer,
+        ClientHasInstaller
+    }
+
+    public enum WorkflowLinkTypes
+    {
+        Always,
+        OnComplete,
+        OnDismissed,
+        OnError,
+        /// <summary>
+        /// Numbered by position, so AfterEngineering is 4.
+        /// </summary>
+        AfterEngineering // Used only by "Engineering" Task Types.
+    }
+
+    public enum TrainingStatus
+    {
+        None = 0,
+        Active = 1,
+        Inactive = 2,
+    }
+
+    public static class TrainingCodes
+    {
+        public const string CENTERPOINT_CODE = "CP";
+        public const string CONFIGURATOR_CODE = "CFG";
+    }
+
+    public enum TranslatorReturnCodes
+    {
+        Success,
+        TranslationsNotImplemented,
+        CultureNotImplemented,
+    }
+
+    public enum TranslationTables
+    {
+        CustomerPriceItems
+    }
+
+    public enum TaxExemptChanges
+    {
+        NoChange,
+        Yes,
+        No
+    }
+
+    public enum TaxCalculationTypes
+    {
+        No,
+        Yes,
+        Tax1Only,
+        Tax2Only
+    }
+
+    public enum TaxFieldTypes
+    {
+        CustomerTax1 = 0,
+        CustomerTax2,
+        DealerTax1,
+        DealerTax2
+    }
+
+    /// <summary>
+    /// Parser states numbered from 0; order follows a root, row, field and attribute sequence.
+    /// </summary>
+    internal enum State
+    {
+        Initial = 0,
+        Root,
+        Row,
+        Field,
+        FieldValue,
+        EndField,
+        EndRow,
+        Attr,
+        AttrValue,
+        EndRoot,
+        Eof
+    }
+
+    /// <summary>
+    /// Represents context for Touch Time method. 
+    /// Depending on Context 
+    /// In case of Zero: TouchTime Model Id and Quote Line Item Id can be used. 
+    /// In case of Non Zero: Entered Quantity needs to be passed to TouchTime method.  
+    /// </summary>
+    public enum TouchTimesContext
+    {
+        /// <summary>
+        /// Zero and nonzero values lead callers to pass different inputs, as the summary describes.
+        /// </summary>
+        TouchTimes = 0,
+        TouchTimeServices,
+        TouchTimeComponents,
+        TouchTimeProblems
+    }
+
+    /// <summary>
+    /// Represents Rate type for TouchTimes methods
+    /// </summary>
+    public enum TouchTimeRateType
+    {
+        /// <summary>
+        /// 0 means no rate type was given.
+        /// </summary>
+        NotSpecified = 0,
+        Builder,
+        HomeOwner 
+    }
+
+}

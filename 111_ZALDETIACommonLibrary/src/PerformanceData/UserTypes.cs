@@ -1,0 +1,12 @@
+namespace ZALDETIA.CommonLibrary.PerformanceData
+{
+	/// <summary>
+	/// Kind of user the performance data is recorded for.
+	/// </summary>
+	public enum UserTypes
+	{
+		Internal,
+		External,
+		Disconnected
+	}
+}

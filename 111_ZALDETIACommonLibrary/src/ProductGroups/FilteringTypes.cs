@@ -1,0 +1,13 @@
+namespace ZALDETIA.CommonLibrary.ProductGroups
+{
+	/// <summary>
+	/// The reason a product-group item was shown or hidden. NotFiltered is the default value.
+	/// </summary>
+	public enum FilteringTypes
+	{
+		NotFiltered,
+		FilteredBecauseOfProductGroupDates,
+		RemovedByCentralizedProductRules,
+		ShowedByCentralizedProductRules
+	}
+}

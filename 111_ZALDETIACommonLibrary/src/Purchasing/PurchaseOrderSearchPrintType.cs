@@ -1,0 +1,8 @@
+namespace ZALDETIA.CommonLibrary.Purchasing
+{
+	public enum PurchaseOrderSearchPrintType : int
+	{
+		Combined,
+		Individual
+	}
+}

@@ -1,0 +1,15 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	/// <summary>
+	/// The result of asking whether a line can be cancelled. It also covers lines that are already
+	/// cancelled or deleted.
+	/// </summary>
+	public enum CanLineBeCanceled : int
+	{
+		CannotBeCanceled,
+		CanBeCanceled,
+		AlreadyCanceled,
+		AlreadyDeleted,
+		CannotBeUnCanceled
+	}
+}

@@ -1,0 +1,11 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	/// <summary>
+	/// An int-backed true/false, where False is 0 and True is 1.
+	/// </summary>
+	public enum CanceledStatus : int
+	{
+		False,
+		True
+	}
+}

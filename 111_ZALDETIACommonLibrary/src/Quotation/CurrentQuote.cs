@@ -1,0 +1,26 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	/// <summary>
+	/// A snapshot of the quote open in the session. As a struct it is copied on assignment, but the
+	/// two clsQuotation fields still refer to the same objects.
+	/// </summary>
+	public struct CurrentQuote
+	{
+		public clsQuotation oCurrentOpenQuote;
+		public CurrentQuoteSource eCurrentQuoteSource;
+		public DirtyStatus eIsDirty;
+		public OpenedLockStatus eOpenedLockStatus;
+		public clsQuotation ParentQuote;
+		public bool QuoteOpenAsDirty;
+	}
+
+	/// <summary>
+	/// Empty is the default, meaning that no quote is open.
+	/// </summary>
+	public enum CurrentQuoteSource
+	{
+		Empty,
+		New,
+		Edit
+	}
+}

@@ -1,0 +1,14 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	/// <summary>
+	/// None is the default, meaning that no request was made.
+	/// </summary>
+	public enum DevFundStatuses
+	{
+		None,
+		Requested,
+		Approved,
+		Denied,
+		Complete
+	}
+}

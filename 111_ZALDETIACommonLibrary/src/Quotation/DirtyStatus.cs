@@ -1,0 +1,12 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	/// <summary>
+	/// Levels of unsaved change, where None is 0.
+	/// </summary>
+	public enum DirtyStatus
+	{
+		None,
+		Light,
+		Heavy
+	}
+}

@@ -1,0 +1,13 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	/// <summary>
+	/// Whether a line can be installed, or is itself an install line.
+	/// </summary>
+	public enum Installable
+	{
+		NotInstallable,
+		Installable,
+		IsInstallaLine,
+		InstallableAlternate
+	}
+}

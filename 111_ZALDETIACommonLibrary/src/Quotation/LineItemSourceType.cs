@@ -1,0 +1,8 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	public enum LineItemSourceType
+	{
+		LineItem,
+		SetupCharge
+	}
+}

@@ -1,0 +1,14 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	/// <summary>
+	/// TemporarySave is -1, which keeps it apart from the upload states, and None is 0.
+	/// </summary>
+	public enum LocalQuoteDirtyBit
+	{
+		TemporarySave = -1,
+        None = 0,
+        UploadToServer,
+        UploadToCache,
+        JustUploadChildQuoteFlag
+	} 
+}

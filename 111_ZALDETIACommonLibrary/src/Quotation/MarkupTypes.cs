@@ -1,0 +1,12 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	/// <summary>
+	/// Whether an adjustment increases or decreases the price.
+	/// </summary>
+	public enum MarkupTypes : int
+	{
+		Markup,
+		Discount,
+		Neither
+	}
+}

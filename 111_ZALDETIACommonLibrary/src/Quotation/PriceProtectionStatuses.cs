@@ -1,0 +1,11 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	public enum PriceProtectionStatuses
+	{
+		None,
+		Requested,
+		Approved,
+		Denied,
+		Complete
+	}
+}

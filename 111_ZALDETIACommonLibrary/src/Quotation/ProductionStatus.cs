@@ -1,0 +1,8 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	public enum ProductionStatus
+	{
+		None,
+		InProduction
+	}
+}

@@ -1,0 +1,22 @@
+//BCS-80802:  new enum with the same name but does not conflict with same-named class in library ZALDETIA.CommonLibrary
+
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+    /// <summary>
+    /// An enum that represents a field that can be selected in the left join
+    /// queries of ProjectTreeSummaryControl.xaml.cs.
+    /// </summary>
+	public enum ProjectTreeFieldType
+	{
+        /// <summary>
+        /// The order here fixes each member's value. Keep it the same if the values are used as
+        /// indices.
+        /// </summary>
+        ClientName,
+        ClientNumber,
+        ContactName,
+        PONumber,
+        CreationDate,
+        LastModified
+	}
+}

@@ -1,0 +1,9 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	public enum QuoteLocations
+	{
+		Normal,
+		OutBox,
+		InBox
+	}
+}

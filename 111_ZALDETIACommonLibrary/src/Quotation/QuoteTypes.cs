@@ -1,0 +1,11 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+    /// <summary>
+    /// TwoStep quotes carry the TwoStep price fields.
+    /// </summary>
+    public enum QuoteTypes
+    {
+        Normal,
+        TwoStep
+    }
+}

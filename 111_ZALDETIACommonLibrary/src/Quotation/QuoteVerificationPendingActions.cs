@@ -1,0 +1,10 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	public enum QuoteVerificationPendingActions
+	{
+		CertifyQuote,
+		EngineerQuote,
+        OrderQuote,
+        None
+	}
+}

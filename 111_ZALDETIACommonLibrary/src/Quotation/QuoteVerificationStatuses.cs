@@ -1,0 +1,10 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	public enum QuoteVerificationStatuses
+	{
+		None,
+		Pending,
+		InProgress,
+		Complete
+	}
+}

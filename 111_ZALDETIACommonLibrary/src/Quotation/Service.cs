@@ -1,0 +1,32 @@
+using System;
+using ZALDETIA.CommonLibrary.SystemSupport;
+
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	public enum ServiceTypes
+	{
+		NotSpecified,
+		LockUp,
+		Warranty
+	}
+
+    /// <summary>
+    /// A flags enum, so a signature can combine roles, for example Customer | Witness = 3. Zero has
+    /// no name and means no signature.
+    /// </summary>
+    [Flags]
+    public enum WBCSignatureType
+    {
+        Customer = 1,
+        Witness = 2,
+        Accepted = 4
+    }
+
+    public enum ServiceLineEditTypes
+    {
+        Unknown,
+        Add,
+        Edit,
+        Delete
+    }
+}

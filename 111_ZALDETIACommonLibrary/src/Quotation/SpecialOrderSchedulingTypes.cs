@@ -1,0 +1,9 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	public enum SpecialOrderSchedulingTypes
+	{
+		None,
+		ManuallyScheduledProductVariance,
+		ManuallyScheduledCustomProduct
+	}
+}

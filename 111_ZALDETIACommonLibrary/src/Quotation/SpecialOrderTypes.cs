@@ -1,0 +1,10 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	public enum SpecialOrderTypes
+	{
+		None,
+		LineItem,
+		Quote,
+		QuoteOptional
+	}
+}

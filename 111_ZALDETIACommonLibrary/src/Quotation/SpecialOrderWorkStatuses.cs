@@ -1,0 +1,10 @@
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+	public enum SpecialOrderWorkStatuses
+	{
+		None,
+		Open,
+		WIP,
+		Return
+	}
+}

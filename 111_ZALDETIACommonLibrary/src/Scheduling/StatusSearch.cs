@@ -1,0 +1,30 @@
+using System.Collections.Generic;
+
+namespace ZALDETIA.CommonLibrary.Scheduling
+{
+    /// <summary>
+    /// ToString returns DisplayText so the object can be shown directly in list controls.
+    /// </summary>
+    public class StatusSearch
+    {
+        public string DisplayText;
+
+        public List<int> Status;
+        public StatusSearch()
+        {
+            DisplayText = "";
+            // Status is never null after either constructor; it starts as an empty list of status
+            // codes.
+            Status = new List<int>();
+        }
+        public StatusSearch(string Text)
+        {
+            DisplayText = Text;
+            Status = new List<int>();
+        }
+        public override string ToString()
+        {
+            return DisplayText;
+        }
+    }
+}

@@ -1,0 +1,35 @@
+namespace ZALDETIA.CommonLibrary.StockUnits
+{
+    public enum StockUnitConfiguratorTypes
+    {
+        WindowAndDoor,
+        Part
+    }
+
+    public enum StockUnitHashMethods
+    {
+        NotSpecified,
+        PartBasics,
+        WindowSetBasics,
+        WindowDetails,
+        Custom
+    }
+
+    public enum StockUnitPriceModActions
+    {
+        None,
+        SetTo,
+        IncreaseBy,
+        MultiplyBy
+    }
+
+    /// <summary>
+    /// Backed by a byte so it fits a one-byte status column; 0 is Inactive, so a default value
+    /// reads as inactive.
+    /// </summary>
+    public enum StockUnitStatuses : byte
+    {
+        Inactive = 0,
+        Active = 1
+    }
+}

@@ -1,0 +1,49 @@
+using System.Windows.Media;
+
+namespace ZALDETIA.CommonLibrary
+{
+    /// <summary>
+    /// Names the WPF element type a style is aimed at.
+    /// </summary>
+    public enum StyleTarget
+    {
+        Button,
+        ToggleButton,
+        Border,
+        Image,
+        GridSplitterHorizontal,
+        GridSplitterVertical,
+        TextBlock,
+        TextBox,
+        StackPanel,
+        Window,
+        RowDefinition,
+        ColumnDefinition,
+        UserControl,
+        Ellipse,
+        ListView,
+        ListViewItem,
+        Label,
+        CheckBox,
+        GroupBox,
+        GridViewColumnHeader,
+        TabItem,
+        TabControl,
+        Rectangle,
+        Grid,
+        VisualBrush,
+        BulletDecorator,
+        ComboBox,
+        /// <summary>
+        /// Spelling differs from the ComboBox member and is matched by name as written.
+        /// </summary>
+        ComboboxItem,
+        GroupItem,
+        Polygon,
+        MenuItem,
+        ContextMenu,
+        ScrollViewer,
+        WrapPanel,
+        RadioButton
+    }
+}

@@ -1,0 +1,14 @@
+using System.Windows;
+using System.Windows.Controls;
+using RenderControl;
+
+namespace ZALDETIA.CommonLibrary
+{
+    public interface IUpdatePKWPF
+    {
+        /// <summary>
+        /// Shows or hides the panel's Cancel button.
+        /// </summary>
+        void SetCancelButtonVisibility(Visibility visibility);
+    }
+}

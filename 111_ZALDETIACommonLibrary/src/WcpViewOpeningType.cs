@@ -1,0 +1,9 @@
+namespace ZALDETIA.CommonLibrary
+{
+    public enum WcpViewOpeningType
+    {
+        Window,
+        Door,
+        GarageDoor
+    }
+}

@@ -1,0 +1,11 @@
+namespace ZALDETIA.CommonLibrary
+{
+    public enum WcpViewPhotoType
+    {
+        StockPhoto,
+        SourcePhotoFromStockPhoto,
+        SourcePhotoFromUserUplaod,
+        ViewPhotoWithDrawings,
+        MergedHousePhoto
+    }
+}

@@ -1,0 +1,16 @@
+using System.Windows.Forms;
+
+namespace ZALDETIA.CommonLibrary
+{
+    /// <summary>
+    /// Names the button a timed prompt acts on; None means no button is chosen.
+    /// </summary>
+    public enum ZALDETIATimedButton
+    {
+        Yes,
+        No,
+        OK,
+        Cancel,
+        None
+    }
+}

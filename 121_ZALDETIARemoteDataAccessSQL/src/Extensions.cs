@@ -1,0 +1,26 @@
+using System;
+using ZALDETIA.ApplicationConfiguration;
+using FENMERO.UnitConfigurationDataAccess.Configuration;
+
+namespace ZALDETIA.RemoteDataAccessSQL
+{
+    internal static class Extensions
+    {
+        /// <summary>
+        /// Only Disc and Sql have a mapping; any other value throws, so a new storage type needs a
+        /// case here.
+        /// </summary>
+        public static BlobConfiguration.ProviderTypes Convert(this BlobStorageType type)
+        {
+            switch (type)
+            {
+                case BlobStorageType.Disc:
+                    return BlobConfiguration.ProviderTypes.Disk;
+                case BlobStorageType.Sql:
+                    return BlobConfiguration.ProviderTypes.Sql;
+                default:
+                    throw new NotImplementedException(string.Format("{0}", type));
+            }
+        }
+    }
+}

@@ -1,0 +1,42 @@
+using System.Windows;
+using System.Windows.Interop;
+using ZALDETIA.CommonLibrary.Quotation;
+
+namespace WeltaRia.DECGraphic
+{
+	/// <summary>
+	/// Interaction logic for AssessmentExpandedForm.xaml
+	/// </summary>
+	public partial class AssessmentExpandedForm : ZALDETIA.CommonLibrary.WPFWindowWrapper
+	{
+		Window m_oParentWindow;
+
+		public AssessmentExpandedForm(Window ParentWindow, System.Collections.Generic.List<AssessmentTileViewModel> tileData, ResourceDictionary styles, clsLineItemMaster LIM, clsLineItem LI, CombinedProductSelectionAndDECConfiguration Configuration)
+		{
+			this.InitializeComponent();
+			Title = "TouchQuote Assessment";
+			m_oParentWindow = ParentWindow;
+			// The window matches the parent's width; the horizontal position is set once the
+			// content is rendered.
+			Width = ParentWindow.ActualWidth;
+			assessmentControl.LoadData(tileData, LIM, LI, Configuration, styles, this);
+		}
+
+		bool m_ContentRendered = false;
+		private void WPFWindowWrapper_ContentRendered(object sender, System.EventArgs e)
+		{
+			// ContentRendered can fire more than once; the window is placed only on the first
+			// time, so a moved window is not snapped back.
+			if (!m_ContentRendered)
+			{
+				m_ContentRendered = true;
+				ZALDETIA.CommonLibrary.UIHelper.RECT oParentWindowRect;
+				ZALDETIA.CommonLibrary.UIHelper.GetWindowRect(new WindowInteropHelper(m_oParentWindow).Handle, out oParentWindowRect);
+				Left = oParentWindowRect.Left;
+				// Centres the window vertically on the parent, using the actual height known only
+				// after render. For example, a 900 parent and a 500 window give Top + 200.
+				Top = oParentWindowRect.Top + (m_oParentWindow.ActualHeight - ActualHeight) / 2;
+			}
+		}
+	}
+}

@@ -1,0 +1,15 @@
+#region Using Directives
+
+
+using WeltaRia.UI;
+using WeltaRia.UI.ConfiguratorPostProcess;
+
+#endregion
+
+namespace WeltaRia.DECGraphic
+{
+    /// <summary>
+    /// Represents the method that handles the QuoteCloned event.
+    /// </summary>
+    public delegate void QuoteClonedEventHandler(object sender, QuoteClonedEventArgs e);
+}

@@ -1,0 +1,7 @@
+namespace ZALDETIA.BOMGenerator.Logic.DataObjects.Other
+{
+    public enum UpdateMappingRuleTypes
+    {
+        Truncation = 0,
+    }
+}

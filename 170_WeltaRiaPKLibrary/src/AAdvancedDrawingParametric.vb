@@ -1,0 +1,3 @@
+#Region " General Shape Parametric "
+
+#End Region

@@ -1,0 +1,11 @@
+Option Explicit On
+Option Strict On
+
+''' <summary>
+''' Represents a segment of a segmented mull
+''' </summary>
+''' <remarks></remarks>
+Public Class GenericMullSegmentADP
+    Inherits AMullSegmentADP
+
+End Class

@@ -1,0 +1,156 @@
+using System;
+using System.Xml;
+using System.Text.RegularExpressions;
+
+namespace ZALDETIA.AutoloaderLib
+{
+    public class XmlWriterValidationWrapper
+    {
+        private XmlWriter m_oInnerWriter = null;
+
+        //just adding the compiled directive adds no apparent delay so we always add it
+        private Regex m_oControlChars = new Regex("", RegexOptions.Compiled);
+
+        public XmlWriterValidationWrapper(XmlWriter writer)
+        {
+            this.m_oInnerWriter = writer;
+        }
+
+        public XmlWriter GetWriter()
+        {
+            return m_oInnerWriter;
+        }
+
+        private string GetCleanString(string value)
+        {
+            if (!string.IsNullOrEmpty(value))
+            {
+                return m_oControlChars.Replace(value, string.Empty);
+            }
+            return value;
+        }
+
+        public void Close()
+        {
+            this.m_oInnerWriter.Close();
+        }
+
+        public void Flush()
+        {
+            this.m_oInnerWriter.Flush();
+        }
+
+        public void WriteAttributeString(string localName, string value)
+        {
+            this.m_oInnerWriter.WriteAttributeString(localName, GetCleanString(value));
+        }
+
+        public void WriteBase64(byte[] buffer, int index, int count)
+        {
+            this.m_oInnerWriter.WriteBase64(buffer, index, count);
+        }
+
+        public void WriteCData(string text)
+        {
+            this.m_oInnerWriter.WriteCData(GetCleanString(text));
+        }
+
+        public void WriteCharEntity(Char ch)
+        {
+            if ((!Char.IsControl(ch)) || ch == '\t' || ch == '\n' || ch == '\r')
+            {
+                this.m_oInnerWriter.WriteCharEntity(ch);
+            }
+        }
+
+        public void WriteComment(string text)
+        {
+            this.m_oInnerWriter.WriteComment(GetCleanString(text));
+        }
+
+        public void WriteDocType(string name, string pubid, string sysid, string subset)
+        {
+            this.m_oInnerWriter.WriteDocType(name, pubid, sysid, subset);
+        }
+
+        public void WriteElementString(string localName, string value)
+        {
+            this.m_oInnerWriter.WriteElementString(localName, GetCleanString(value));
+        }
+
+        public void WriteEndAttribute()
+        {
+            this.m_oInnerWriter.WriteEndAttribute();
+        }
+
+        public void WriteEndDocument()
+        {
+            this.m_oInnerWriter.WriteEndDocument();
+        }
+
+        public void WriteEndElement()
+        {
+            this.m_oInnerWriter.WriteEndElement();
+        }
+
+        public void WriteEntityRef(string name)
+        {
+            this.m_oInnerWriter.WriteEntityRef(name);
+        }
+
+        public void WriteFullEndElement()
+        {
+            this.m_oInnerWriter.WriteFullEndElement();
+        }
+
+        public void WriteProcessingInstruction(string name, string text)
+        {
+            this.m_oInnerWriter.WriteProcessingInstruction(name, GetCleanString(text));
+        }
+
+        public void WriteRaw(string data)
+        {
+            this.m_oInnerWriter.WriteRaw(this.m_oControlChars.Replace(data, string.Empty));
+        }
+
+        public void WriteStartAttribute(string prefix, string localName, string ns)
+        {
+            this.m_oInnerWriter.WriteStartAttribute(prefix, localName, ns);
+        }
+
+        public void WriteStartDocument(bool standalone)
+        {
+            this.m_oInnerWriter.WriteStartDocument(standalone);
+        }
+
+        public void WriteStartDocument()
+        {
+            this.m_oInnerWriter.WriteStartDocument();
+        }
+
+        public void WriteStartElement(string prefix, string localName, string ns)
+        {
+            this.m_oInnerWriter.WriteStartElement(prefix, localName, ns);
+        }
+
+        public void WriteStartElement(string localName, string ns)
+        {
+            this.m_oInnerWriter.WriteStartElement(localName, ns);
+        }
+
+        public void WriteStartElement(string localName)
+        {
+            this.m_oInnerWriter.WriteStartElement(localName);
+        }
+
+        public void WriteString(string text)
+        {
+            this.m_oInnerWriter.WriteString(GetCleanString(text));
+        }
+
+        public void WriteWhitespace(string ws)
+        {
+            this.m_oInnerWriter.WriteWhitespace(ws);
+        }
+    }
+}

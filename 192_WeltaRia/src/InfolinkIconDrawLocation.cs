@@ -1,0 +1,11 @@
+namespace WeltaRia
+{
+    /// <summary>
+    /// BottomRight is zero and is the default location.
+    /// </summary>
+    public enum InfolinkIconDrawLocation
+    {
+        BottomRight,
+        Side
+    }
+}

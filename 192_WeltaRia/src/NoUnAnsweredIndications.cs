@@ -1,0 +1,16 @@
+namespace WeltaRia
+{
+    /// <summary>
+    /// Default is zero; DoNothing is a separate choice, not the default.
+    /// </summary>
+    public enum NoUnAnsweredIndications
+    {
+        Default ,
+        ClearQuestionFocus ,
+        SelectFirstWindowSet ,
+        SelectFirstWrapping ,
+        SelectAllUnits,
+        DisplayUnitIsCompleteMessage ,
+        DoNothing 
+    }
+}

@@ -1,0 +1,72 @@
+using System;
+using ZALDETIA.CommonLibrary;
+
+namespace WeltaRia
+{
+	/// <summary>
+	/// Typed list of BOMGroup objects.
+	/// </summary>
+	public class BOMGroupList : ZALDETIAArrayList
+	{
+        public BOMGroupList()
+            : base() { }
+
+        public BOMGroupList(int capacity)
+            : base(capacity) { }
+
+        public BOMGroupList(System.Collections.ICollection collection)
+            : base(collection) { }
+
+        /// <summary>
+        /// Add expects a group name string and wraps it in a new BOMGroup; passing a BOMGroup or
+        /// any non-string here throws InvalidCastException.
+        /// </summary>
+        public override int Add(object Value)
+        {
+            BOMGroup bg = new BOMGroup((string)Value);
+            return base.Add(bg);
+        }
+        
+		//Gets or sets the BOMGroup at the specified index.
+		public new BOMGroup this[int indexin]
+		{
+			get
+			{
+                return (BOMGroup)base[indexin];
+			}
+			set
+			{
+				base[indexin] = value;
+			}
+		}
+
+        /// <summary>
+        /// Lookup by Name, ignoring case. The setter replaces every match and never adds.
+        /// </summary>
+        public BOMGroup this[string groupName]
+        {
+            get
+            {
+                foreach (BOMGroup bg in this)
+                { 
+                    if (bg.Name.Equals(groupName, StringComparison.OrdinalIgnoreCase)) 
+                    {
+                        return bg;
+                    }
+                }
+                return null;
+            }
+            set
+            {
+                for (int i = 0; i < this.Count; i++)
+                {
+                    if (this[i].Name.Equals(groupName, StringComparison.OrdinalIgnoreCase))
+                    {
+                        this[i] = value;
+                    }
+                }
+            }
+        }
+        
+    }
+}

@@ -1,0 +1,31 @@
+using System;
+
+using ZALDETIA.CommonLibrary;
+
+namespace WeltaRia
+{
+    #region WindowGroupContexts Enum
+    /// <summary>
+    /// Enumerates the contexts under which the WindowGroupWorkStation acts
+    /// </summary>
+    public enum WindowGroupContexts
+    {
+        /// <summary>
+        /// Unk
+        /// </summary>
+        Unknown,
+        /// <summary>
+        /// New
+        /// </summary>
+        New,
+        /// <summary>
+        /// NewFromCopy
+        /// </summary>
+        NewFromCopy,
+        /// <summary>
+        /// Edit
+        /// </summary>
+        Edit
+    }
+    #endregion
+}

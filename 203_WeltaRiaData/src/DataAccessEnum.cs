@@ -1,0 +1,35 @@
+namespace WeltaRia.Data
+{
+    /// <summary>
+    /// Local mode is used by the developer
+    /// Local mode occurs when a web service accesses the database locally
+    /// </summary>
+    public enum DataAccessModes
+    {
+        Local,
+
+        Remote,
+        
+        Mixed
+    }
+
+    public enum EdgeInterpolation
+    {
+        RoundUpLowerMaxValueUpper,
+
+        InterpolateLowerMaxValueUpper,
+
+        MaxValueLowerAndUpper,
+    }
+
+    public enum DeferredConversion
+    {
+        /// <summary>
+        /// Numbering starts at 1, so the default value 0 matches no member.
+        /// </summary>
+        LineItemsIdentity = 1,
+        LineItemPriceMods,
+        LineItemCustomerPriceMods,
+        MD5Hash
+    }
+}

@@ -1,0 +1,27 @@
+namespace WeltaRia.Data
+{
+	/// <summary><see cref="SimpleBin.Price"/> Return Code</summary>
+	public enum PricingReturnCodes
+	{
+	/// <summary>No Round</summary>
+	NoRound = 0,
+
+	/// <summary>Round Width</summary>
+	RoundWidth  = 1,
+
+	/// <summary>Round Height</summary>
+	RoundHeight = 2,
+
+	/// <summary>Round All</summary>
+	RoundAll = 3,
+
+	/// <summary>No Round Height</summary>
+	NoRoundHeight = 4,
+
+	/// <summary>No Round Width</summary>
+	NoRoundWidth = 5,
+
+	/// <summary>No Round All</summary>
+	NoRoundAll = 6
+	}
+}

@@ -1,0 +1,18 @@
+namespace WeltaRia.Data
+{
+	/// <summary>database  string enumeration</summary>
+	/// <remarks>
+	/// <see href="http://www.connectionstrings.com"/>
+	/// </remarks>
+	public enum SQLConnectionType
+	{
+		/// <summary>AccessMDB</summary>
+		AccessMDB,
+
+		/// <summary>SQLite</summary>
+		SQLite,
+
+		/// <summary>SQLServer</summary>
+		SQLServer
+	}
+}

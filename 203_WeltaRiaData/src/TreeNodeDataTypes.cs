@@ -1,0 +1,20 @@
+namespace WeltaRia.Data
+{
+	using System;
+	
+	/// <summary>Enumeration TreeNodeDataTypes</summary>
+	public enum TreeNodeDataTypes
+	{
+	/// <summary>Tree</summary>
+	Tree = 0,
+		
+	/// <summary>Windowset</summary>
+	WindowSet = 1,
+	
+	///<summary>FavoriteProduct</summary>
+	[Obsolete] FavoriteProduct = 2,
+	
+	///<summary>Brand</summary>
+	Brand = 3
+	}
+}

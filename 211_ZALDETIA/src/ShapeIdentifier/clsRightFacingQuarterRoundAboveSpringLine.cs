@@ -1,0 +1,37 @@
+using System.Collections;
+namespace ZALDETIA.ShapeIdentifier
+{
+	/// <summary>
+	/// Measurements come from the base constructor; only the reported shape differs.
+	/// </summary>
+	public class clsRightFacingQuarterRoundAboveSpringLine :clsQuarterRoundAboveSpringLine
+	{
+		EShapes m_eShape;
+
+		public clsRightFacingQuarterRoundAboveSpringLine(ArrayList alRegions):base(alRegions)
+		{
+			// This field hides the base one and is set after the base constructor has run.
+			m_eShape=EShapes.RightFacingQuarterRoundAboveSpringLine;
+		}
+
+		#region IShape Members
+
+		public override EShapes Shape
+		{
+			get
+			{
+				return m_eShape;
+			}
+		}
+
+		public override object GetObject
+		{
+			get
+			{
+				return this;
+			}
+		}
+
+		#endregion
+	}
+}

@@ -1,0 +1,24 @@
+using System;
+using ZALDETIA.CommonLibrary;
+namespace ResourceSchedulingClassLibrary
+{
+  /// <summary>
+  /// Enum of possible contact types.
+  /// </summary>
+  public enum ContactType
+  {
+    NoAction,
+    SendEmail,
+    SendAppointment
+  }
+
+  /// <summary>
+  /// Enum to express the fit of an appointment scheduling given its constraints.
+  /// </summary>
+  public enum ConstraintCheck
+  {
+    Pass,
+    Warn,
+    Fail
+  }
+}

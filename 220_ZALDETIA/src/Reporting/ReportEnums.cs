@@ -1,0 +1,29 @@
+namespace ZALDETIA.Reporting {
+
+    /// <summary>
+    /// The numeric values may be stored or exchanged, so keep them fixed.
+    /// </summary>
+    public enum Actions {
+        Display = 0,
+        Print = 1,
+        Export = 2
+    }
+
+    /// <summary>
+    /// These numbers are written as integers into the export XML, so renumbering breaks stored
+    /// jobs.
+    /// </summary>
+    public enum ReportExportTypes {
+        Pdf = 0,
+        CompressedTiff = 1,
+        UncompressedTiff = 2,
+        MHtml = 3,
+        Html = 4
+    }
+
+    public enum TabletReportViewerAction {
+        None = 0,
+        AddSignature = 1,
+        Email = 2
+    }
+}

@@ -1,0 +1,6 @@
+''' <summary>
+''' Concrete calculator; all behaviour comes from ADimensioningTemplateCalculator.
+''' </summary>
+Public Class DimensioningTemplateCalculator
+    Inherits ADimensioningTemplateCalculator
+End Class

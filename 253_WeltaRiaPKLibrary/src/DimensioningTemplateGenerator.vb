@@ -1,0 +1,6 @@
+''' <summary>
+''' Concrete generator; all behaviour comes from ADimensioningTemplateGenerator.
+''' </summary>
+Public Class DimensioningTemplateGenerator
+    Inherits ADimensioningTemplateGenerator
+End Class

@@ -1,0 +1,7 @@
+''' <summary>
+''' Concrete segment with no behaviour beyond AMullSegmentADP.
+''' </summary>
+Public Class GenericMullSegmentADP
+    Inherits AMullSegmentADP
+
+End Class

@@ -1,0 +1,11 @@
+''' <summary>
+''' LouverMaterials enumeration
+''' </summary>
+''' <remarks></remarks>
+Public Enum LouverMaterials
+    ''' <summary>
+    ''' Glass is 0, so an unset material reads as Glass, not Other.
+    ''' </summary>
+    Glass
+    Other
+End Enum

@@ -1,0 +1,12 @@
+''' <summary>
+''' StatusErrorLevels enumeration
+''' </summary>
+''' <remarks></remarks>
+Public Enum StatusErrorLevels
+    ''' <summary>
+    ''' OK is 0, HardError 1 and Warning 2, so the numeric order does not follow severity.
+    ''' </summary>
+    OK
+    HardError
+    Warning
+End Enum

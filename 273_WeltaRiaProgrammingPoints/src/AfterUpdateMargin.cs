@@ -1,0 +1,39 @@
+using System;
+using ZALDETIA.CommonLibrary.Quotation;
+using ZALDETIA.ApplicationObject;
+namespace WeltaRia.ProgrammingPoints
+{
+    /// <summary>
+    /// Says which level the finished margin update applied to: the quote, a line item master or one
+    /// line item.
+    /// </summary>
+    public enum AfterUpdateMarginParametersTypes
+    {
+        Quote,
+        LineItemMaster,
+        LineItem
+    }
+
+    public class AfterUpdateMarginParameters : BaseLineItemProgrammingPointParams
+    {
+        public AfterUpdateMarginParameters(AfterUpdateMarginParametersTypes type, clsQuotation quote, clsLineItemMaster lim, clsLineItem li,
+            clsApplicationObject appobject, bool usingTieredPromotion)
+            : base(appobject, quote, lim, li)
+        {
+            Type = type;
+            UsingTieredPromotion = usingTieredPromotion;
+        }
+
+        /// <summary>
+        /// Shorter overload; the tiered promotion flag defaults to false.
+        /// </summary>
+        public AfterUpdateMarginParameters(AfterUpdateMarginParametersTypes type, clsQuotation quote, clsLineItemMaster lim, clsLineItem li,
+            clsApplicationObject appobject)
+            : this(type, quote, lim, li, appobject, false)
+        {
+        }
+
+        public AfterUpdateMarginParametersTypes Type { get; private set; }
+        public bool UsingTieredPromotion { get; set; }
+    }
+}

@@ -1,0 +1,72 @@
+using System;
+using ZALDETIA.CommonLibrary.Quotation;
+using ZALDETIA.ApplicationObject;
+namespace WeltaRia.ProgrammingPoints
+{
+    /// <summary>
+    /// Says which level the margin update applies to: the quote, a line item master or one line
+    /// item.
+    /// </summary>
+    public enum BeforeUpdateMarginParametersTypes
+    {
+        Quote,
+        LineItemMaster,
+        LineItem
+    }
+
+    /// <summary>
+    /// Results a hook returns before a margin update.
+    /// </summary>
+    public class BeforeUpdateMarginResults
+    {
+        public bool ApplyTieredPricing { get; set; }
+        public string ExtraDataString { get; set; }
+        public object ExtraDataObject { get; set; }
+
+        public BeforeUpdateMarginResults()
+        {
+            // Tiered pricing is applied unless a hook sets this false.
+            ApplyTieredPricing = true;
+            ExtraDataString = string.Empty;
+            ExtraDataObject = null;
+        }
+    }
+
+    public class BeforeUpdateMarginParameters : BaseLineItemProgrammingPointParams
+    {
+        public BeforeUpdateMarginParameters(BeforeUpdateMarginParametersTypes type, clsQuotation quote, clsLineItemMaster lim, clsLineItem li, clsApplicationObject appobject,
+            bool promotionsModified, bool usingTieredPromotion)
+            : base(appobject, quote, lim, li)
+        {
+            Type = type;
+            PromotionsModified = promotionsModified;
+            // A fresh result object is made on each construction, so the default values hold until
+            // a hook changes them.
+            Results = new BeforeUpdateMarginResults();
+            UsingTieredPromotion = usingTieredPromotion;
+        }
+
+        /// <summary>
+        /// Shorter overload; the tiered promotion flag defaults to false.
+        /// </summary>
+        public BeforeUpdateMarginParameters(BeforeUpdateMarginParametersTypes type, clsQuotation quote, clsLineItemMaster lim, clsLineItem li,
+            clsApplicationObject appobject, bool promotionsModified)
+            : this(type, quote, lim, li, appobject, promotionsModified, false)
+        {
+        }
+
+        /// <summary>
+        /// Shortest overload; both the promotions flag and the tiered flag default to false.
+        /// </summary>
+        public BeforeUpdateMarginParameters(BeforeUpdateMarginParametersTypes type, clsQuotation quote, clsLineItemMaster lim, clsLineItem li,
+            clsApplicationObject appobject)
+            : this(type, quote, lim, li, appobject, false)
+        {
+        }
+
+        public BeforeUpdateMarginParametersTypes Type { get; private set; }
+        public bool PromotionsModified { get; private set; }
+        public BeforeUpdateMarginResults Results { get; set; }
+        public bool UsingTieredPromotion { get; set; }
+    }
+}

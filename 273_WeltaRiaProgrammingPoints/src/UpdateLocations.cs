@@ -1,0 +1,17 @@
+namespace WeltaRia.ProgrammingPoints
+{
+    /// <summary>
+    /// Values are explicit, so new locations should take the next free number, 8.
+    /// </summary>
+    public enum UpdateLocations
+    {
+        PKUpdate = 0,
+        Contract = 1,
+        Book = 2,
+        Certify = 3,
+        Order = 4,
+        LoadQuote = 5,
+        UpdateDP = 6,
+        LoadTouchQuoteForWindows = 7
+    }
+}

@@ -1,0 +1,18 @@
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.CommonLibrary.Quotation;
+
+namespace WeltaRia.ProgrammingPoints
+{
+    /// <summary>
+    /// The hook reports a problem through ErrorMessage, which starts null.
+    /// </summary>
+    public class WcmCreateNewQuoteInfo : BaseQuoteProgrammingPointParams
+    {
+        public WcmCreateNewQuoteInfo(clsApplicationObject appObject, clsQuotation quote)
+            : base(appObject, quote)
+        {
+        }
+
+        public string ErrorMessage { get; set; }
+    }
+}
