@@ -2,21 +2,11 @@ using System;
 using System.IO;
 using WeltaRia.Log;
 using Xunit;
-using ZALDETIA.Exception;
 
 namespace Suite.Tests
 {
-    public class ExceptionAndLogTests
+    public class LogUtilityTests
     {
-        [Fact]
-        public void SolvaLinCarriesItsDescriptionAndSourceIntoTheMessage()
-        {
-            var e = new SolvaLin("Quote not found", "clsQuote.Load");
-            Assert.Equal("clsQuote.Load", e.ErrorSource);
-            Assert.EndsWith("Quote not found", e.Message);
-            Assert.Equal(new SolvaLin().Message, new System.Exception().Message.Replace("System.Exception", "ZALDETIA.Exception.SolvaLin"));
-        }
-
         [Fact]
         public void LogUtilityAppendsMessagesAndNestedExceptionsToItsFile()
         {
