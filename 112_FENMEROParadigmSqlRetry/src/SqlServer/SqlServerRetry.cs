@@ -49,6 +49,13 @@ namespace FENMERO.ParadigmSqlRetry.SqlServer
         {
         }
         /// <summary>
+        /// Creates a class ready for sql execution with retry, without a retry logger.
+        /// </summary>
+        /// <param name="sqlServerConnectionString">The destination sql connection string.</param>
+        public SqlServerRetry(String sqlServerConnectionString) : this(sqlServerConnectionString, null)
+        {
+        }
+        /// <summary>
         /// Creates a class ready for sql execution with retry.
         /// </summary>
         /// <param name="sqlServerConnectionString">The destination sql connection string.</param>
