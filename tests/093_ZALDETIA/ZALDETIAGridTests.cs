@@ -19,6 +19,12 @@ namespace Suite.Tests
                 Assert.Equal("W1", grid.Cells[2, 3].Text);
                 Assert.Equal(2, grid.Cells[2, 3].Row);
                 Assert.Equal(3, grid.Cells[2, 3].Col);
+                var at = grid.Cells[2, 3].Location;
+                Assert.Same(grid.Cells[2, 3], grid.GetCellAt(at.X + 1, at.Y + 1));
+                grid.Cells[2, 3].Selected = true;
+                Assert.Same(grid.Cells[2, 3], grid.SelectedCells[0]);
+                grid.ClearSelectedItems();
+                Assert.Empty(grid.SelectedCells);
                 grid.Clear();
                 Assert.Equal("", grid.Cells[2, 3].Text);
             }

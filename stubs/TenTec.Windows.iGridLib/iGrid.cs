@@ -1,0 +1,282 @@
+// Stand-in for the iGrid control (not served by NuGet): a grid of rows, keyed columns and cells with
+// selection and sort/group lists, written from the callers in DorroTo.GroupGrid. It paints no cells.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Collections.ObjectModel;
+using System.ComponentModel;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace TenTec.Windows.iGridLib
+{
+    public class iGrid : Control, ISupportInitialize
+    {
+        private readonly List<iGRow> m_oSelected = new List<iGRow>();
+        private int m_iCurRow = -1;
+
+        public iGrid()
+        {
+            Rows = new iGRowCollection(this);
+            Cols = new iGColCollection(this);
+            Cells = new iGCellCollection(this);
+            SelectedRows = new ReadOnlyCollection<iGRow>(m_oSelected);
+        }
+
+        public iGRowCollection Rows { get; }
+        public iGColCollection Cols { get; }
+        public iGCellCollection Cells { get; }
+        public ReadOnlyCollection<iGRow> SelectedRows { get; }
+        public iGSortObject SortObject { get; } = new iGSortObject();
+        public iGSortObject GroupObject { get; } = new iGSortObject();
+        public iGGroupBox GroupBox { get; } = new iGGroupBox();
+        public iGRowPattern DefaultAutoGroupRow { get; } = new iGRowPattern();
+        public iGColPattern DefaultCol { get; } = new iGColPattern();
+        public iGGridLines GridLines { get; } = new iGGridLines();
+        public iGScrollBar VScrollBar { get; } = new iGScrollBar();
+        public ImageList ImageList { get; set; }
+        public bool UseXPStyles { get; set; }
+        public bool RowMode { get; set; }
+        public iGSelectionMode SelectionMode { get; set; }
+
+        public void SetCurRow(int rowIndex) { m_iCurRow = rowIndex; }
+
+        void ISupportInitialize.BeginInit() { }
+        void ISupportInitialize.EndInit() { }
+
+        internal void SetSelected(iGRow row, bool selected)
+        {
+            if (selected) m_oSelected.Add(row); else m_oSelected.Remove(row);
+            OnSelectionChanged(EventArgs.Empty);
+        }
+
+        protected virtual void OnSelectionChanged(EventArgs e) { }
+        protected virtual void OnBeforeContentsSorted(EventArgs e) { }
+        protected virtual void OnAfterContentsSorted(EventArgs e) { }
+        protected virtual void OnBeforeContentsGrouped(EventArgs e) { }
+        protected virtual void OnAfterContentsGrouped(EventArgs e) { }
+        protected virtual void OnCustomSort(iGCustomSortEventArgs e) { }
+        protected virtual void OnCustomGroupValue(iGCustomGroupValueEventArgs e) { }
+        protected virtual void OnCellDynamicFormatting(iGCellDynamicFormattingEventArgs e) { }
+        protected virtual void OnCellMouseDown(iGCellMouseDownEventArgs e) { }
+    }
+
+    public class iGCol
+    {
+        internal iGCol(string key, object text, int index) { Key = key; Text = text; Index = index; }
+
+        public string Key { get; }
+        public object Text { get; set; }
+        public int Index { get; internal set; }
+        public bool AllowMoving { get; set; } = true;
+        public iGSortType SortType { get; set; }
+        public iGSortOrder SortOrder { get; set; }
+        public iGCellStyle CellStyle { get; } = new iGCellStyle();
+        public object DefaultCellValue { get; set; }
+        public int Width { get; set; }
+        public int MinWidth { get; set; }
+    }
+
+    public class iGColCollection : IEnumerable<iGCol>
+    {
+        private readonly iGrid m_oGrid;
+        private readonly List<iGCol> m_oCols = new List<iGCol>();
+        internal iGColCollection(iGrid grid) { m_oGrid = grid; }
+
+        public int Count { get { return m_oCols.Count; } }
+        public iGCol this[int index] { get { return m_oCols[index]; } }
+        public iGCol this[string key] { get { return m_oCols.Find(c => c.Key == key); } }
+
+        public iGCol Add(string key, string text)
+        {
+            var col = new iGCol(key, text, m_oCols.Count);
+            m_oCols.Add(col);
+            return col;
+        }
+
+        public bool KeyExists(string key) { return this[key] != null; }
+        /// <summary>Sort and group items name columns, so they go with them.</summary>
+        public void Clear()
+        {
+            m_oCols.Clear();
+            m_oGrid.SortObject.Clear();
+            m_oGrid.GroupObject.Clear();
+        }
+
+        public IEnumerator<iGCol> GetEnumerator() { return m_oCols.GetEnumerator(); }
+        IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
+    }
+
+    public class iGRow
+    {
+        private readonly iGrid m_oGrid;
+        private readonly Dictionary<iGCol, iGCell> m_oCells = new Dictionary<iGCol, iGCell>();
+        private bool m_bSelected;
+
+        internal iGRow(iGrid grid)
+        {
+            m_oGrid = grid;
+            Cells = new iGRowCellCollection(this);
+            RowTextCell = new iGCell(this, null);
+        }
+
+        public int Index { get; internal set; }
+        public object Tag { get; set; }
+        public string Key { get; set; }
+        public int Level { get; set; }
+        public bool Expanded { get; set; } = true;
+        public iGRowType Type { get; internal set; }
+        public bool Selectable { get; set; } = true;
+        public bool Sortable { get; set; } = true;
+        public iGRowCellCollection Cells { get; }
+        public iGCell RowTextCell { get; }
+        public iGCellStyle CellStyle { get; } = new iGCellStyle();
+
+        public bool Selected
+        {
+            get { return m_bSelected; }
+            set
+            {
+                if (m_bSelected == value) return;
+                m_bSelected = value;
+                m_oGrid.SetSelected(this, value);
+            }
+        }
+
+        internal iGCell GetCell(iGCol col)
+        {
+            if (col == null) return null;
+            iGCell cell;
+            if (!m_oCells.TryGetValue(col, out cell))
+                m_oCells[col] = cell = new iGCell(this, col) { Value = col.DefaultCellValue };
+            return cell;
+        }
+
+        internal iGrid Grid { get { return m_oGrid; } }
+    }
+
+    public class iGRowCellCollection
+    {
+        private readonly iGRow m_oRow;
+        internal iGRowCellCollection(iGRow row) { m_oRow = row; }
+
+        public iGCell this[int colIndex] { get { return m_oRow.GetCell(m_oRow.Grid.Cols[colIndex]); } }
+        public iGCell this[string colKey] { get { return m_oRow.GetCell(m_oRow.Grid.Cols[colKey]); } }
+    }
+
+    public class iGRowCollection : IEnumerable<iGRow>
+    {
+        private readonly iGrid m_oGrid;
+        private readonly List<iGRow> m_oRows = new List<iGRow>();
+        internal iGRowCollection(iGrid grid) { m_oGrid = grid; }
+
+        public int Count { get { return m_oRows.Count; } }
+        public iGRow this[int index] { get { return m_oRows[index]; } }
+
+        public iGRow Add() { return Insert(m_oRows.Count); }
+
+        public iGRow Insert(int index)
+        {
+            var row = new iGRow(m_oGrid);
+            m_oRows.Insert(index, row);
+            Renumber(index);
+            return row;
+        }
+
+        public void RemoveAt(int index)
+        {
+            m_oRows[index].Selected = false;
+            m_oRows.RemoveAt(index);
+            Renumber(index);
+        }
+
+        public void Clear()
+        {
+            while (m_oRows.Count > 0) RemoveAt(m_oRows.Count - 1);
+        }
+
+        public void CollapseAll() { SetExpanded(false); }
+        public void ExpandAll() { SetExpanded(true); }
+
+        private void SetExpanded(bool expanded)
+        {
+            foreach (iGRow row in m_oRows)
+                if (row.Type == iGRowType.AutoGroupRow) row.Expanded = expanded;
+        }
+
+        private void Renumber(int from)
+        {
+            for (int i = from; i < m_oRows.Count; i++) m_oRows[i].Index = i;
+        }
+
+        public IEnumerator<iGRow> GetEnumerator() { return m_oRows.GetEnumerator(); }
+        IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
+    }
+
+    public class iGCellCollection
+    {
+        private readonly iGrid m_oGrid;
+        internal iGCellCollection(iGrid grid) { m_oGrid = grid; }
+
+        public iGCell this[int rowIndex, int colIndex] { get { return m_oGrid.Rows[rowIndex].Cells[colIndex]; } }
+    }
+
+    public class iGCell
+    {
+        private readonly iGCol m_oCol;
+        internal iGCell(iGRow row, iGCol col) { Row = row; m_oCol = col; }
+
+        public iGRow Row { get; }
+        public int ColIndex { get { return m_oCol == null ? -1 : m_oCol.Index; } }
+        public string ColKey { get { return m_oCol == null ? null : m_oCol.Key; } }
+        public object Value { get; set; }
+        public string FormatString { get; set; }
+        public int ImageIndex { get; set; } = -1;
+        public Color ForeColor { get; set; }
+        public Color BackColor { get; set; }
+        public Font Font { get; set; }
+        public iGContentAlignment TextAlign { get; set; }
+        public iGCellType Type { get; set; }
+
+        public string Text
+        {
+            get
+            {
+                if (Value == null) return string.Empty;
+                return FormatString == null ? Value.ToString() : string.Format(FormatString, Value);
+            }
+        }
+    }
+
+    public class iGSortItem
+    {
+        internal iGSortItem(int index, int colIndex, iGSortOrder order, iGSortType type)
+        {
+            Index = index; ColIndex = colIndex; SortOrder = order; SortType = type;
+        }
+
+        public int Index { get; }
+        public int ColIndex { get; }
+        public iGSortOrder SortOrder { get; set; }
+        public iGSortType SortType { get; set; }
+    }
+
+    public class iGSortObject
+    {
+        private readonly List<iGSortItem> m_oItems = new List<iGSortItem>();
+
+        public int Count { get { return m_oItems.Count; } }
+        public iGSortItem this[int index] { get { return m_oItems[index]; } }
+
+        public iGSortItem Add(int colIndex, iGSortOrder order, iGSortType type)
+        {
+            var item = new iGSortItem(m_oItems.Count, colIndex, order, type);
+            m_oItems.Add(item);
+            return item;
+        }
+
+        public bool Contains(int colIndex) { return IndexOf(colIndex) >= 0; }
+        public int IndexOf(int colIndex) { return m_oItems.FindIndex(i => i.ColIndex == colIndex); }
+        public void Clear() { m_oItems.Clear(); }
+    }
+}
