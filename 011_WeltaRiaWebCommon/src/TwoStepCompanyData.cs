@@ -1,8 +1,8 @@
 using System;
 using System.Text;
 using System.Xml;
-using SerializationReader = WeltaRia.Application.Settings.CSLASerializationReader;
-using SerializationWriter = WeltaRia.Application.Settings.CSLASerializationWriter;
+using SerializationReader = WeltaRia.WebCommon.SerializationReader;
+using SerializationWriter = WeltaRia.WebCommon.SerializationWriter;
 using CultureInfo = System.Globalization.CultureInfo;
 
 namespace WeltaRia.WebCommon

@@ -2,9 +2,8 @@ using System;
 using System.Text;
 using System.Xml;
 using CultureInfo = System.Globalization.CultureInfo;
-using Serialization = WeltaRia.Application.Settings.CSLASerialization;
-using SerializationReader = WeltaRia.Application.Settings.CSLASerializationReader;
-using SerializationWriter = WeltaRia.Application.Settings.CSLASerializationWriter;
+using SerializationReader = WeltaRia.WebCommon.SerializationReader;
+using SerializationWriter = WeltaRia.WebCommon.SerializationWriter;
 
 namespace WeltaRia.WebCommon
 {

@@ -6,6 +6,7 @@ using System.Data;
 using System.Data.SqlClient;
 using System.DirectoryServices;
 using System.Security.Cryptography;
+using ParadigmPlus = WeltaRia;
 
 namespace WeltaRia.WebCommon
 {

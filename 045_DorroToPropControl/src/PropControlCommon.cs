@@ -449,6 +449,7 @@ namespace DorroTo.PropControl
         /// </summary>
         SubCategory,
         DropDownCheckBox,
+        Unknown,
     }
     public enum PropDataType
     {

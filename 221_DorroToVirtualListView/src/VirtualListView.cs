@@ -294,7 +294,7 @@ namespace DorroTo.VirtualListView
                 string className = values.GetType().FullName;
                 switch (className)
                 {
-                    case "DorroTo.VirtualListView.VirtualListView.ListViewItemCollection":
+                    case "DorroTo.VirtualListView.VirtualListView+ListViewItemCollection":
                         if (_colType != CollectionType.Blank && _colType != CollectionType.ListViewItemCollection)
                             throw new ArgumentException("Can not mix ListViewItemCollection with existing collection", "value");
 

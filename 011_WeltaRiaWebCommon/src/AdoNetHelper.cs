@@ -1,0 +1,26 @@
+// Turns a DataSet into bytes and back for WrappedDataSet (missing from the first commit): its XML with the schema.
+using System.Data;
+using System.IO;
+
+namespace WeltaRia.WebCommon
+{
+    internal static class AdoNetHelper
+    {
+        public static byte[] SerializeDataSet(DataSet dataSet)
+        {
+            using (var stream = new MemoryStream())
+            {
+                dataSet.WriteXml(stream, XmlWriteMode.WriteSchema);
+                return stream.ToArray();
+            }
+        }
+
+        public static DataSet DeserializeDataSet(byte[] data)
+        {
+            var dataSet = new DataSet();
+            using (var stream = new MemoryStream(data))
+                dataSet.ReadXml(stream, XmlReadMode.ReadSchema);
+            return dataSet;
+        }
+    }
+}

@@ -1,0 +1,9 @@
+// The configurator types of the Configurators table (missing from the first commit): 0 is the window and door
+// configurator whose brands carry PK versions (BrandVersions, SynchronizedPKBrandVersionInfo).
+namespace WeltaRia.WebCommon
+{
+    public enum ConfiguratorType
+    {
+        ParadigmPlus = 0
+    }
+}

@@ -1,0 +1,49 @@
+// Asymmetric (RSA) key engine (missing from the first commit; written from its callers), on the framework's RSA.
+using System;
+using System.Security.Cryptography;
+
+namespace WeltaRia.WebCommon.Encryption
+{
+    public class Asymmetric
+    {
+        /// <summary>The public half of a key pair, as the framework's key XML.</summary>
+        public class PublicKey
+        {
+            public string Xml;
+        }
+
+        /// <summary>The whole key pair, as the framework's key XML.</summary>
+        public class PrivateKey
+        {
+            public string Xml;
+        }
+
+        public Asymmetric(int keySize) { KeySizeBits = keySize; }
+
+        public int KeySizeBits { get; set; }
+
+        public void GenerateNewKeyset(ref PublicKey publicKey, ref PrivateKey privateKey)
+        {
+            using (var rsa = new RSACryptoServiceProvider(KeySizeBits))
+            {
+                rsa.PersistKeyInCsp = false;
+                publicKey = new PublicKey { Xml = rsa.ToXmlString(false) };
+                privateKey = new PrivateKey { Xml = rsa.ToXmlString(true) };
+            }
+        }
+
+        public Data Encrypt(Data data, PublicKey key) { return Transform(key.Xml, rsa => rsa.Encrypt(data.Bytes, false)); }
+
+        public Data Decrypt(Data data, PrivateKey key) { return Transform(key.Xml, rsa => rsa.Decrypt(data.Bytes, false)); }
+
+        private Data Transform(string keyXml, Func<RSACryptoServiceProvider, byte[]> transform)
+        {
+            using (var rsa = new RSACryptoServiceProvider())
+            {
+                rsa.PersistKeyInCsp = false;
+                rsa.FromXmlString(keyXml);
+                return new Data(transform(rsa));
+            }
+        }
+    }
+}

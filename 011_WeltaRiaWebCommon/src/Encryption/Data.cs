@@ -1,0 +1,21 @@
+// Bytes handed to and from the encryption engines (missing from the first commit; written from its callers).
+using System;
+using System.Text;
+
+namespace WeltaRia.WebCommon.Encryption
+{
+    public class Data
+    {
+        public static readonly Encoding CODE_PAGE_1252 = Encoding.GetEncoding(1252);
+
+        public Data(byte[] bytes) { Bytes = bytes; }
+
+        public Data(string text, Encoding encoding) : this(encoding.GetBytes(text)) { }
+
+        public byte[] Bytes { get; set; }
+
+        public string Base64 { get { return Convert.ToBase64String(Bytes); } }
+
+        public string GetText(Encoding encoding) { return encoding.GetString(Bytes); }
+    }
+}
