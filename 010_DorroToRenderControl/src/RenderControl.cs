@@ -1119,7 +1119,7 @@ namespace DorroTo.RenderControl
                         m_fRotationAngle = RotationAngle;
                         RenderHelper theRenderHelper = new RenderHelper();
                         // calculate the scale                        
-                        RenderParams oRP = theRenderHelper.CalculateScale(this.TotalWidth, this.TotalHeight, (float)this.Width, (float)this.Height, Convert.ToInt32(this.Margin), this.oPointOrigin, fBlackOnWhite, fWireOnly, this.menuItemSmoothing.Checked, this.m_dZoom, this.m_dOffsetX, this.m_dOffsetY);
+                        RenderParams oRP = theRenderHelper.CalculateScale(this.TotalWidth, this.TotalHeight, (float)this.Width, this.Height, Convert.ToInt32(this.Margin), this.oPointOrigin, fBlackOnWhite, fWireOnly, this.menuItemSmoothing.Checked, this.m_dZoom, this.m_dOffsetX, this.m_dOffsetY);
                         oRP.HotColor = this.HotColor;
                         oRP.NotHotOpacity = this.NotHotOpacity;
                         oRP.WindowFillOption = this.WindowFillOption;
@@ -2602,7 +2602,7 @@ namespace DorroTo.RenderControl
                 TotalWidth,
                 TotalHeight,
                 (float)this.Width,
-                (float)this.Height,
+                this.Height,
                 Convert.ToInt32(Margin),
                 oPointOrigin,
                 fBlackOnWhite,

@@ -133,7 +133,7 @@ namespace DorroTo.RenderControl
 
 			if (m_lPrimeContainers != null)
 			{
-				var defaultLight = new DirectionalLight(Colors.White, new Vector3D(-3, -4, -7));
+				var defaultLight = new System.Windows.Media.Media3D.DirectionalLight(Colors.White, new Vector3D(-3, -4, -7));
 				m_oModel3DGroup.Children.Add(defaultLight);
 
 				var ambientLight = new AmbientLight(Colors.DarkGray);
@@ -215,7 +215,7 @@ namespace DorroTo.RenderControl
 			// Selected meshes are always opaque; unselected ones use NotHotOpacity. The opacity is
 			// applied only to image or fallback brushes.
 			var opacity = hot ? 1 : this.NotHotOpacity;
-			Material mat;
+			System.Windows.Media.Media3D.Material mat;
 			
 			if (string.IsNullOrEmpty(o3DPrime.BrushImageFilename) || string.IsNullOrEmpty(o3DPrime.ImageRootDir) || o3DPrime.Hidden)
 			{
@@ -312,7 +312,7 @@ namespace DorroTo.RenderControl
             // Releases any capture taken on mouse down.
             Mouse.Capture(m_oCaptureBorder, CaptureMode.None);
 
-            var point = e.GetPosition((Visual)m_oViewport);
+            var point = e.GetPosition(m_oViewport);
 
             // A click counts only if the left button went down on this control and the release
             // point is not past its right or bottom edge.

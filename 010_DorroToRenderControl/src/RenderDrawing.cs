@@ -893,7 +893,7 @@ namespace DorroTo.RenderControl
 
                     if (only3DPrimes)
                     {
-                        Draw3DMesh.Draw3DPrimesOnGraphics(buffer, primesToDraw, renderParams);
+                        Draw3DPrimes(buffer, primesToDraw, renderParams);
                     }
                     else
                     {
@@ -904,6 +904,12 @@ namespace DorroTo.RenderControl
                     }
                 }
             }
+        }
+
+        // In its own method so that DrawMe draws 2D primes where WPF (PresentationCore, which the meshes need) is absent.
+        private static void Draw3DPrimes(Graphics buffer, List<Tuple<IDrawItems, bool, PrimeContainer, LayerContainer>> primesToDraw, RenderParams renderParams)
+        {
+            Draw3DMesh.Draw3DPrimesOnGraphics(buffer, primesToDraw, renderParams);
         }
 
         private static bool HidePrime(IDrawItems prime, bool hideTextPrimes, bool hideDimensions, bool only3DPrimes)

@@ -1089,7 +1089,7 @@ namespace DorroTo.RenderControl.Primes
             if (xnode != null)
                 Hidden = Convert.ToBoolean(MyUtility.GetAttrValue(xnode, 0), formatInfo);
 
-            TextureColor = MyUtility.LoadColorSerialization(node, null, "TextureColor");
+            TextureColor = MyUtility.LoadColorSerialization(node, null, "TextureColor", null);
         }
 
         // This Prime knows how to serialize itself into binary serialization format when instructed to, using the "fast" method.

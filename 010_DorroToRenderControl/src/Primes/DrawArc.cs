@@ -943,6 +943,10 @@ namespace DorroTo.RenderControl.Primes
 
 
         #region Constructors
+        public DrawArc(float xCenter, float yCenter, float radius, float startangle, float endangle)
+            : this(xCenter, yCenter, radius, startangle, endangle, 0f, Color.Black, 0)
+        { }
+
         public DrawArc(float xCenter, float yCenter, float radius, int startangle, int endangle, float linewidth, Color c, short linestyle) 
             : this(xCenter, yCenter, radius, Convert.ToSingle(startangle), Convert.ToSingle(endangle), linewidth, c, linestyle)
         { }
@@ -1144,8 +1148,8 @@ namespace DorroTo.RenderControl.Primes
             starty = oRP.Origin.Y * oRP.PixelsPerUnitOfMeasurment;
 
             Pen oPen = new Pen(ADrawItems.GetDrawingColor(
-                fHot ? (KeepColorWhenSelected ? HotOption.Selected : HotOption.HotTrack) 
-                : HotOption.Normal, this.linecolor, oRP), iWidth);
+                fHot ? (KeepColorWhenSelected ? HotOption.SelectedButDisplaysAsUnselected : HotOption.IsSelected) 
+                : HotOption.IsNotSelected, this.linecolor, oRP), iWidth);
             
             // The pen is never disposed in this method.
             oPen.DashStyle = new PrimeHelper().ReturnDashStyle(this.linestyle);

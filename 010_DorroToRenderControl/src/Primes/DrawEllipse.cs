@@ -352,7 +352,7 @@ namespace DorroTo.RenderControl.Primes
 			if(fill!=Color.Empty)
 				graph.FillEllipse(new SolidBrush(fill),x,y,w,h);
 
-			Pen p=new Pen(GetDrawingColor((fHot ? HotOption.Hot : HotOption.Normal ),this.linecolor,oRP),lw);
+			Pen p=new Pen(GetDrawingColor((fHot ? HotOption.IsSelected : HotOption.IsNotSelected ),this.linecolor,oRP),lw);
 			p.DashStyle=new PrimeHelper().ReturnDashStyle(this.linestyle);
 			graph.DrawEllipse(p,x,y,w,h);
 

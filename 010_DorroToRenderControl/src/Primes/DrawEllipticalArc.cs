@@ -794,7 +794,7 @@ namespace DorroTo.RenderControl.Primes {
             float originX = oRP.Origin.X * oRP.PixelsPerUnitOfMeasurment;
             float originY = oRP.Origin.Y * oRP.PixelsPerUnitOfMeasurment;
 
-            Pen oPen = new Pen((ADrawItems.GetDrawingColor(fHot ? ADrawItems.HotOption.RubberBand : ADrawItems.HotOption.NoHot, cLineColor, oRP)), iLineWidthPrime);
+            Pen oPen = new Pen((ADrawItems.GetDrawingColor(fHot ? ADrawItems.HotOption.IsSelected : ADrawItems.HotOption.IsNotSelected, cLineColor, oRP)), iLineWidthPrime);
             oPen.DashStyle = new PrimeHelper().ReturnDashStyle(sLineStyle);
 
             // So this is repeated here in code because setting the rRectangle.Width 

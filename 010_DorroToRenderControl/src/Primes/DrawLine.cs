@@ -44,6 +44,8 @@ namespace DorroTo.RenderControl.Primes
 		/// </summary>
 		public DrawLine() : this(0.0f, 0.0f, 0.0f, 0.0f, 0.0f, Color.Black, 0)
 		{;}
+		public DrawLine(float x, float y, float x2, float y2) : this(x, y, x2, y2, 0.0f, Color.Black, 0)
+		{;}
 		public DrawLine(float x, float y, float x2, float y2, float lw, Color c, short ls)
 		{
 			this.p1x = x;
@@ -486,9 +488,9 @@ namespace DorroTo.RenderControl.Primes
 			// The origin is in units and is scaled like the points. It is subtracted from X but
 			// added to Y because Y is already flipped.
 			float oY = oRP.Origin.Y * oRP.PixelsPerUnitOfMeasurment;
-			// When hot, KeepColorWhenSelected picks HotOption.Always instead of Normal; when not
-			// hot, Never is used.
-			Pen pen	= new Pen(GetDrawingColor(fHot ? this.KeepColorWhenSelected ? ADrawItems.HotOption.Always : ADrawItems.HotOption.Normal : ADrawItems.HotOption.Never, this.linecolor , oRP), widMultipler);
+			// When hot, KeepColorWhenSelected picks HotOption.SelectedButDisplaysAsUnselected instead of IsSelected; when not
+			// hot, IsNotSelected is used.
+			Pen pen	= new Pen(GetDrawingColor(fHot ? this.KeepColorWhenSelected ? ADrawItems.HotOption.SelectedButDisplaysAsUnselected : ADrawItems.HotOption.IsSelected : ADrawItems.HotOption.IsNotSelected, this.linecolor , oRP), widMultipler);
 			pen.DashStyle = oPrimeHelper.ReturnDashStyle(this.linestyle);
 			// Sometimes _p1x and _p2x are huge and cause GDI+ to throw an exception. We can ignore the draw.
 			try

@@ -517,7 +517,7 @@ namespace DorroTo.RenderControl.Primes
             // 2-pixel pen.
             float penWidth = (this.linewidth == 0f) ? 1f : this.linewidth * oRP.PixelsPerUnitOfMeasurment;
 
-            ADrawItems.HotOption FinalHotOption = (fHot == true) ? ADrawItems.HotOption.Hot : ADrawItems.HotOption.Cold;
+            ADrawItems.HotOption FinalHotOption = (fHot == true) ? ADrawItems.HotOption.IsSelected : ADrawItems.HotOption.IsNotSelected;
 
             Pen p = new Pen(ADrawItems.GetDrawingColor(FinalHotOption, this.linecolor, oRP), penWidth);
             p.DashStyle = new PrimeHelper().ReturnDashStyle(this.linestyle);

@@ -1929,8 +1929,8 @@ namespace DorroTo.RenderControl.Primes
         graphicsPath.CloseAllFigures();
 
         // Hovering shows the selection colour unless KeepColorWhenSelected is set, in which case
-        // HotOption.DueToControlHot is passed instead.
-        HotOption hotOption = (fHot) ? ( KeepColorWhenSelected ?  HotOption.DueToControlHot : HotOption.IsSelected ) : HotOption.IsNotSelected;
+        // HotOption.SelectedButDisplaysAsUnselected is passed instead.
+        HotOption hotOption = (fHot) ? ( KeepColorWhenSelected ?  HotOption.SelectedButDisplaysAsUnselected : HotOption.IsSelected ) : HotOption.IsNotSelected;
 
         Color lineColortouse;
         // Grille regions always outline in black and ignore LineColor. When not hot, NotHotOpacity

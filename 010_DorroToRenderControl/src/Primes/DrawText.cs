@@ -391,7 +391,7 @@ namespace DorroTo.RenderControl.Primes
 
                 // Selected items take the hot colour unless KeepColorWhenSelected is set;
                 // otherwise the normal font colour is used.
-                Color d = ADrawItems.GetDrawingColor(fHot == true ? KeepColorWhenSelected == true ? HotOption.KeepColor : HotOption.UseHotColor : HotOption.UseNormalColor, cFontColor, oRP);
+                Color d = ADrawItems.GetDrawingColor(fHot == true ? KeepColorWhenSelected == true ? HotOption.SelectedButDisplaysAsUnselected : HotOption.IsSelected : HotOption.IsNotSelected, cFontColor, oRP);
 
                 // Any exception thrown while building the pivot or drawing is swallowed, so a
                 // failure here leaves this item undrawn without stopping the render. The method

@@ -1263,7 +1263,7 @@ namespace DorroTo.RenderControl.Primes
                         thePrime = new DrawImage(string.Empty);
                         break;
                     case "Draw3DMesh":
-                        thePrime = new Draw3DMesh();
+                        thePrime = NewDraw3DMesh();
                         break;
                 }
 
@@ -1412,6 +1412,12 @@ namespace DorroTo.RenderControl.Primes
             }
         }
 
+        // In its own method so that layers of 2D primes load where WPF (PresentationCore, which the mesh needs) is absent.
+        private static ADrawItems NewDraw3DMesh()
+        {
+            return new Draw3DMesh();
+        }
+
         internal static void LoadPrimesListSerialization(SerializationReader reader,
            ArrayList primes)
         {
@@ -1460,7 +1466,7 @@ namespace DorroTo.RenderControl.Primes
                         oDrawPrime = new DrawImage(string.Empty);
                         break;
                     case PrimeTypes.Draw3DMesh:
-                        oDrawPrime = new Draw3DMesh();
+                        oDrawPrime = NewDraw3DMesh();
                         break;
                 }
 

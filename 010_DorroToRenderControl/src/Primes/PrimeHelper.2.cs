@@ -1,6 +1,5 @@
 #region Using Directives
 
-using IVDMathLib;
 using System;
 using System.Collections;
 using System.Collections.Generic;

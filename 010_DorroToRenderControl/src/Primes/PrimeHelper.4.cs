@@ -7,7 +7,6 @@ using System.Globalization;
 using System.Linq;
 using System.Text;
 using System.Text.RegularExpressions;
-using DorroTo.RenderControl.Utilities;
 
 
 namespace DorroTo.RenderControl.Primes
@@ -177,17 +176,7 @@ namespace DorroTo.RenderControl.Primes
 						primeLimits = ((DrawImage)drawPrimes[i]).GetThisPrimeRect();
 						break;
 					case "DorroTo.RenderControl.Primes.Draw3DMesh":
-						var thisMesh = (Draw3DMesh)drawPrimes[i];
-						if ((thisMesh.Positions != null) && (thisMesh.Positions.Count > 0))
-						{
-							for (int j = 0; j < thisMesh.Positions.Count; j++)
-							{
-								// Point3D is a struct, so each position is replaced whole. Z is
-								// left unchanged because only a 2D shift is applied.
-								thisMesh.Positions[j] = new System.Windows.Media.Media3D.Point3D(thisMesh.Positions[j].X + dX, thisMesh.Positions[j].Y + dY, thisMesh.Positions[j].Z);
-							}
-						}
-						primeLimits = thisMesh.GetThisPrimeRect();
+						primeLimits = SetMeshStartPointBy(drawPrimes[i], dX, dY);
 						break;
 				}
 
@@ -202,6 +191,23 @@ namespace DorroTo.RenderControl.Primes
 				}
 			}
 			return returnLimits;
+		}
+
+		// The mesh case of SetPrimesStartPointBy, in its own method so that the 2D primes move where WPF
+		// (PresentationCore, which the mesh's positions need) is absent.
+		private static RectangleF SetMeshStartPointBy(object prime, float dX, float dY)
+		{
+			var thisMesh = (Draw3DMesh)prime;
+			if ((thisMesh.Positions != null) && (thisMesh.Positions.Count > 0))
+			{
+				for (int j = 0; j < thisMesh.Positions.Count; j++)
+				{
+					// Point3D is a struct, so each position is replaced whole. Z is
+					// left unchanged because only a 2D shift is applied.
+					thisMesh.Positions[j] = new System.Windows.Media.Media3D.Point3D(thisMesh.Positions[j].X + dX, thisMesh.Positions[j].Y + dY, thisMesh.Positions[j].Z);
+				}
+			}
+			return thisMesh.GetThisPrimeRect();
 		}
 
 		public static void ZeroStartPoint(ref ArrayList primeContainers, bool includeInvisibleLayersLimit)
@@ -486,7 +492,7 @@ namespace DorroTo.RenderControl.Primes
 			// With no intersection, or with the listed intersect kinds, the radial gap |distance
 			// to centre - radius| is used. Otherwise the distance is the nearer of the arc's two
 			// end points.
-			if (iIntersects == IntersectPoint.NoIntersection ||
+			if (iIntersects == IntersectPoint.None ||
 				iIntersects == IntersectPoint.OnTwo ||
 				iIntersects == IntersectPoint.OnBoth)
 			{

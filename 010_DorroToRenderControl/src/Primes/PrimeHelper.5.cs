@@ -340,6 +340,10 @@ namespace DorroTo.RenderControl.Primes
             public bool HasSingleValue(bool direction)
             { return direction ? HasSingleX : HasSingleY; }
 
+            /// <summary>Whether this prime's minimum on either axis is a position to scan from: lines and arcs only.</summary>
+            public bool DirectionMinVal
+            { get { return IsLine || IsArc; } }
+
             #endregion
 
             public OuterPrimeInfo(int primeIndex, object prime, float tolerance)

@@ -61,9 +61,12 @@ namespace DorroTo.RenderControl.DrawDXF.Autocad
 		Elevation=38,
 		Thickness=39,
 		Height=40,
+		Radius=40,
 		Measurement=42,
 		LineType=48 ,
 		Rotation=50,
+		StartAngle=50,
+		EndAngle=51,
 		DimensionType=70,
 		AttachmentPoint=71,
 		DimensionTextStyle=72,
@@ -95,6 +98,10 @@ namespace DorroTo.RenderControl.DrawDXF.Autocad
 	/// </summary>
 	public enum ELWPolylineGroupCodes
 	{
+		X=10,
+		Y=20,
+		Elevation=38,
+		Thickness=39,
 		StartWidth=40 ,
 		EndWidth=41 ,
 		Bulge=42 ,
@@ -102,6 +109,36 @@ namespace DorroTo.RenderControl.DrawDXF.Autocad
 		PolylineFlag=70 ,
 		NumberOfVertices=90,
 		AcDbPolyline=100
+	}
+
+	/// <summary>
+	/// Identifies a AutoCAD line group code; the values are those of EGraphicObjGroupCodes.
+	/// </summary>
+	public enum ELineGroupCodes
+	{
+		Thickness=39,
+		LineType=48,
+		LineWeight=370
+	}
+
+	/// <summary>
+	/// Identifies a AutoCAD dimension group code.
+	/// </summary>
+	public enum EDimensionGroupCodes
+	{
+		UserDimensionText=1,
+		X0=10,
+		X1=11,
+		X3=13,
+		X4=14,
+		Y0=20,
+		Y1=21,
+		Y3=23,
+		Y4=24,
+		MeasuredDimensionText=42,
+		Angle=50,
+		DimensionType=70,
+		AttachmentPoint=71
 	}
 
 	/// <summary>
