@@ -26,21 +26,6 @@ namespace ZALDETIA.AutoloaderLib
 		Pricing
 	}
 
-	/// <summary>
-	/// Flags type
-	/// </summary>
-	[Flags()]
-	public enum InstallForUsers
-	{
-		/// <summary>
-		/// Values are powers of two so they combine: External | Internal is 3, meaning both kinds
-		/// of user.
-		/// </summary>
-		None = 0,
-		External = 1,
-		Internal = 2
-	}
-	
 	[Flags()]
 	public enum SQLToAccessFilterType
 	{
@@ -335,12 +320,6 @@ namespace ZALDETIA.AutoloaderLib
 		Unspecified = 0,
 		CenterPoint = 1,
 		TouchQuoteForWindows = 2
-	}
-
-	public enum RegistryKeyLocations
-	{
-		CurrentUser = 0,
-		LocalMachine = 1
 	}
 
 	public enum IPCStatus

@@ -1,4 +1,6 @@
 using System;
+using ZALDETIA.UpdaterLib;
+using ZALDETIA.Autoloader;
 using System.Collections.Generic;
 using System.Management;
 using System.Xml;
@@ -9,7 +11,6 @@ using System.IO;
 using System.Security.Cryptography;
 using System.Security.Permissions;
 using System.Text;
-using ZALDETIA.AutoloaderLib.Interfaces;
 using System.Xml.Serialization;
 using System.Runtime.InteropServices;
 using System.Data.SQLite;
@@ -408,7 +409,7 @@ namespace ZALDETIA.AutoloaderLib
         public bool SQLToAccessPasswordMatchesLocalCenterpoint(DBStruct db)
         {
             // The server copy needs no local password, so it always counts as matching.
-            if (DBStruct.DBType.CenterpointServer == db.DatabaseType)
+            if (DataProviderType.SQLServer == db.DatabaseType)
             {
                 return true;
             }
@@ -423,7 +424,7 @@ namespace ZALDETIA.AutoloaderLib
 
         public void UpdateLocalCenterpointSQLToAccessPassword(DBStruct db)
         {
-            if (DBStruct.DBType.CenterpointServer == db.DatabaseType)
+            if (DataProviderType.SQLServer == db.DatabaseType)
             {
                 return; //Do nothing
             }

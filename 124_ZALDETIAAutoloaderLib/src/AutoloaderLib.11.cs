@@ -9,12 +9,9 @@ using System.Timers;
 using System.Windows.Forms;
 using System.Xml;
 
-using ZALDETIA.General;
-using ZALDETIA.Services.Data;
 using System.Web.Services;
 using System.Web.Services.Protocols;
 using ZALDETIA.WebDav;
-using ZALDETIA.Services;
 using Ionic;
 
 namespace ZALDETIA.AutoloaderLib

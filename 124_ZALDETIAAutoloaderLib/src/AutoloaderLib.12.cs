@@ -8,7 +8,6 @@ using System.Text;
 using System.Windows.Forms;
 using ZALDETIA.AutoloaderLib;
 using System.IO;
-using ZALDETIA.Services.WCFProxyFactory;
 using System.Threading;
 using ZALDETIA.AutoloaderLib.Shared;
 
@@ -958,8 +957,8 @@ namespace ZALDETIA.AutoloaderLib
                         // The database result uses bResult, the overall result so far, which does
                         // not yet include this file's own outcome.
                         PerformanceData.BinaryPatchDBResult = bResult 
-                            ? AutoloaderBaseCampBinaryPatchResult.BinaryPatchSuccess 
-                            : AutoloaderBaseCampBinaryPatchResult.BinaryPatchFailed;
+                            ? AutoloaderBaseCampBinaryPatchResult.Successful 
+                            : AutoloaderBaseCampBinaryPatchResult.Unsuccessful;
                     }
                     if (bPatch)
                     {

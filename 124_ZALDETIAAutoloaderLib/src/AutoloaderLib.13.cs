@@ -20,7 +20,6 @@ using ZALDETIA.AutoloaderLib.Resources;
 using ZALDETIA.AutoloaderLib.Shared;
 
 using LogicalDisk = ZALDETIA.AutoloaderLib.Shared.LogicalDisk;
-using ClassExtensions = ZALDETIA.AutoloaderLib.Shared.ClassExtensions;
 using EnumExtensions = ZALDETIA.AutoloaderLib.Shared.EnumExtensions;
 
 #endregion

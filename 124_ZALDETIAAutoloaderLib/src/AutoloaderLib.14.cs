@@ -11,18 +11,8 @@ using System.Windows.Forms;
 using System.Xml;
 using System.Xml.XPath;
 
-using ZALDETIA.DataServices.BrandService;
-using ZALDETIA.DataServices.BrandService.Externals.Parsers;
-using ZALDETIA.DataServices.BrandService.Impl;
-using ZALDETIA.DataServices.LicensingService;
-using ZALDETIA.DataServices.LicensingService.Types;
 using ZALDETIA.WebDav;
-using ZALDETIA.DataServices;
-using ZALDETIA.DataServices.Product;
-using ZALDETIA.DataServices.User;
-using ZALDETIA.DataServices.ManagementService;
 using ZALDETIA.AutoloaderLib.Shared;
-using ZALDETIA.AutoloaderLib.Extensions;
 using System.Data.SqlClient;
 
 using Ionic.Zip;

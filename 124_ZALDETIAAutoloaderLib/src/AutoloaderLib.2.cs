@@ -11,17 +11,11 @@ using System.Text;
 using System.Diagnostics;
 using System.Web;
 using System.Collections.Generic;
-using ZALDETIA.AutoloaderLib.DataAccess;
-using ZALDETIA.AutoloaderLib.SyncData;
 using ZALDETIA.AutoloaderLib.Versioning;
 using System.Linq;
 using ZALDETIA.AutoloaderLib.Shared;
 using ADODB;
-using ZALDETIA.AutoloaderLib.Shared.TransformationRuleset;
-using ZALDETIA.AutoloaderLib.Shared.Constants;
-using ZALDETIA.AutoloaderLib.ReportingSchema;
 using System.ServiceModel;
-using ZALDETIA.AutoloaderLib.Helpers;
 
 namespace ZALDETIA.AutoloaderLib
 {

@@ -11,7 +11,6 @@ using ADOX;
 using System.Diagnostics;
 using System.Text;
 using System.Runtime.InteropServices;
-using Type = ZALDETIA.Ac.Utilities.Types.Type;
 
 namespace ZALDETIA.AutoloaderLib
 {

@@ -23,17 +23,11 @@ using System.Web.Services;
 using System.Web.SessionState;
 using System.Globalization;
 using System.Data.SqlServerCe;
-using AutoloaderApp;
 using Ionic.Zip;
-using MultiFileUploader;
 using System.Xml.XPath;
-using Treeview;
 using System.Data.Common;
 using System.Runtime.InteropServices;
 using ZALDETIA.AutoloaderLib.Shared;
-using ZALDETIA.Diagnostics;
-using static ZALDETIA.AutoloaderLib.CachePopulationUtils;
-using ZALDETIA.AutoloaderAdmin;
 
 namespace ZALDETIA.AutoloaderLib
 {
@@ -120,7 +114,7 @@ namespace ZALDETIA.AutoloaderLib
 				zeroVersion = -1;
 				if (isValidDatabaseSchemLocation)
 				{
-					newDBVersionInformation = GetLocalCenterpointDatabaseSchemaVersions(dbSchemaUpdater, DatabaseLocation);
+					newDBVersionInformation = GetLocalCenterpointDatabaseSchemaVersions(dbSchemaUpdater, DatabaseLocation, DBFactory.GetPassword(m_eDataProviderType, DatabaseLocation));
 
 					if (newDBVersionInformation != null)
 					{
@@ -269,7 +263,7 @@ namespace ZALDETIA.AutoloaderLib
 					// but IsPKExist reports missing local brand data. For example, local 12 with
 					// server 12 and a missing brand still sets requestFullPK.
 					bool requestFullPK = (iLocalPKVersion < newConfiguratorVersion || (iLocalPKVersion == newConfiguratorVersion &&
-						!IsPKExist(sConfiguratorReleaseDate, newConfiguratorVersion, GetLocalBrandVersions(GetConfiguratorType(ConfiguratorID), newConfiguratorVersion), out missingBrandVersions)));
+						!IsPKExist(sConfiguratorReleaseDate, newConfiguratorVersion, GetLocalBrandVersions(GetConfiguratorType(ConfiguratorID), newConfiguratorVersion), out missingBrandVersions, null)));
 					// The cache is checked when the role is full-cache population, or when a full
 					// PK is needed, the manifest cache check is not skipped, and there is no
 					// direct path to the server data (a service run, no downloads yet, or

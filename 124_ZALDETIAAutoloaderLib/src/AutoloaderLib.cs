@@ -5,8 +5,6 @@ using System.Data.SqlServerCe;
 using ADODB;
 using ADOX;
 using System.Data.OleDb;
-using ZALDETIA.AutoloaderLib.UpdateRunningHelper;
-using ZALDETIA.CompressionNamespace;
 using System.Data.SQLite;
 using ZALDETIA.AutoloaderLib.Shared;
 

@@ -269,7 +269,7 @@ namespace ZALDETIA.AutoloaderLib
         {
             bool retVal = false;
             RegistryKey hk;
-            if (ai.RegistryKeyLocation == ApplicationInstallRegistryKeyLocation.CurrentUser)
+            if (ai.RegistryKeyLocation == RegistryKeyLocations.CurrentUser)
             {
                 hk = Registry.CurrentUser;
             }

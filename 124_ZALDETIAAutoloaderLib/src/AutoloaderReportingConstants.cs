@@ -34,7 +34,8 @@ namespace ZALDETIA.AutoloaderLib
         Repair = 2,
         BaseCamp = 3,
         SilentMode = 4,
-        ApplicationMode = 5
+        ApplicationMode = 5,
+        Web = 6
     }
     /// <summary>
     /// The values are explicit so that process exit codes stay fixed when members are added. 0

@@ -25,7 +25,7 @@ namespace ZALDETIA.AutoloaderLib
         /// Invoke blocks the caller until the UI thread has run the delegate. Before Load finishes,
         /// or after a cancel, nothing runs and null is returned, so callers must allow for null.
         /// </summary>
-        public static object RunDelegateOnThreadedUI(AutoloaderStatus threadedDialog, Delegate inputDelegate, object[] options)
+        public static object RunDelegateOnThreadedUI(AutoloaderStatus threadedDialog, Delegate inputDelegate, params object[] options)
         {
             if ((threadedDialog.UICreated == true) && (threadedDialog.Canceled == false))
             {

@@ -205,10 +205,10 @@ namespace ZALDETIA.AutoloaderLib.sAutoloader {
             this.results = results;
         }
         
-        public ZALDETIA.AutoloaderLib.ReturnCodes Result {
+        public ZALDETIA.AutoloaderLib.sAutoloader.ReturnCodes Result {
             get {
                 this.RaiseExceptionIfNecessary();
-                return ((ZALDETIA.AutoloaderLib.ReturnCodes)(this.results[0]));
+                return ((ZALDETIA.AutoloaderLib.sAutoloader.ReturnCodes)(this.results[0]));
             }
         }
         
@@ -261,10 +261,10 @@ namespace ZALDETIA.AutoloaderLib.sAutoloader {
             this.results = results;
         }
         
-        public ZALDETIA.AutoloaderLib.ReturnCodes Result {
+        public ZALDETIA.AutoloaderLib.sAutoloader.ReturnCodes Result {
             get {
                 this.RaiseExceptionIfNecessary();
-                return ((ZALDETIA.AutoloaderLib.ReturnCodes)(this.results[0]));
+                return ((ZALDETIA.AutoloaderLib.sAutoloader.ReturnCodes)(this.results[0]));
             }
         }
         

@@ -1,4 +1,3 @@
-using ZALDETIA.Utilities;
 
 namespace ZALDETIA.AutoloaderLib
 {

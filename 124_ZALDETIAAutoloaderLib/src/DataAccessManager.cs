@@ -24,6 +24,9 @@ namespace ZALDETIA.AutoloaderLib
     /// </summary>
     public class DataAccessManager : IAutoloaderDataAccess, IAutoloaderCacheDataAccess
     {
+		/// <summary>The formats a data file is served in, as the server numbers them.</summary>
+		public const int DATA_FILE_ZIP = 0, DATA_FILE_COMPRESSED = 1, DATA_FILE_GZIP = 2;
+
 		#region private fields
 		private string m_sAppPath = null;
 		private AutoloaderWebDataAccess m_oWebServicesDataAccess = null;
@@ -31,6 +34,8 @@ namespace ZALDETIA.AutoloaderLib
 		private AutoloaderCacheDataAccess m_oCacheDataAccess = null;
         private AutoloaderGlobalCacheDataAccess m_oGlobalCacheDataAccess = null;
 		private bool m_bDataCacheEnabled = false;
+		/// <summary>Off when the global cache is not to be used.</summary>
+		public bool GlobalCacheEnabled { get; set; }
         private bool m_bIsInternalUser = false;
         private WebDAVServerInfo m_oGlobalDataCacheServerInfo = null;
        		

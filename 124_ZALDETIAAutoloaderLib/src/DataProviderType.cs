@@ -15,6 +15,9 @@ namespace ZALDETIA.AutoloaderLib
     {
         OleDb,
         SQLite,
-        SQLCE
+        SQLCE,
+        SQLServer,
+        Access = OleDb,
+        SqlCE4 = SQLCE
     }
 }

@@ -113,7 +113,7 @@ namespace ZALDETIA.AutoloaderLib
 				{
 					retValue = false;
 
-					AutoloaderServerSideUpdateRecord record = cacheValidationErrors.GetUpdateRecord(Convert.ToInt32(UpdateTypes.CacheValidation));
+					AutoloaderServerSideUpdateRecord record = cacheValidationErrors.GetUpdateRecord(Convert.ToInt32(AutoloaderLib.UpdateTypes.CacheValidation));
 					record.PKVersion = cachePKVersion.BrandVersionInfo.PKVersion;
 					record.PKBrands = cachePKVersion.BrandVersionInfo.BrandName;
 					string msg = String.Format("The required PK version: {0}, Brand Name: {1} is not present or corrupted in the cache.", record.PKVersion, cachePKVersion.BrandVersionInfo.BrandName);

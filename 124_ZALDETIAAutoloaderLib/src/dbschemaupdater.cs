@@ -13,7 +13,7 @@ namespace ZALDETIA.AutoloaderLib
 {
     #region "DBSchemaUpdaterSqlCE"
 
-    public class DBSchemaUpdaterSqlCE : AutoloaderLib.IDBSchemaUpdater
+    public class DBSchemaUpdaterSqlCE : IDBSchemaUpdater
     {
         #region Variables Declaration
 
@@ -72,7 +72,7 @@ namespace ZALDETIA.AutoloaderLib
                 // A missing password is looked up for this database location.
                 if (string.IsNullOrEmpty(Password))
                 {
-                    Password = ZALDETIA.AutoloaderLib.DBFactory.GetPassword(AutoloaderLib.DataProviderType.SQLCE, DatabaseLocation);
+                    Password = ZALDETIA.AutoloaderLib.DBFactory.GetPassword(DataProviderType.SQLCE, DatabaseLocation);
                 }
 
                 oConnection = (SqlCeConnection)DBFactory.GetConnection(DataProviderType.SQLCE, DBFactory.GetConnectionString(DataProviderType.SQLCE, DatabaseLocation, Password));
@@ -720,7 +720,7 @@ namespace ZALDETIA.AutoloaderLib
             index.OrdinalPosition = dr.GetInt32(5);
             index.ColumnName = dr.GetString(6);
             // A collation of 1 means ascending; any other value is treated as descending.
-            index.SortOrder = (SortOrderEnum)(dr.GetInt16(7) == 1 ? SortOrderEnum.ASC : SortOrderEnum.DESC);
+            index.SortOrder = (SortOrderEnum)(dr.GetInt16(7) == 1 ? SortOrderEnum.Asc : SortOrderEnum.Desc);
 
             list.Add(index);
         }

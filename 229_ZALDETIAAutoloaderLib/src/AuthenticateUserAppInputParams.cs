@@ -1,5 +1,5 @@
-using ZALDETIA.AutoloaderLib.SecureServiceLogic;
 using System;
+using ZALDETIA.UpdaterLib;
 using System.Text;
 using System.Globalization;
 

@@ -1,4 +1,3 @@
-using ZALDETIA.AutoloaderLib.SecureServiceLogic;
 using System;
 using System.Text;
 using System.Globalization;

@@ -1,4 +1,5 @@
 using System;
+using ZALDETIA.UpdaterLib;
 using System.Collections.Generic;
 using System.Text;
 
@@ -10,7 +11,6 @@ using System.Web.Services.Protocols;
 
 using ZALDETIA.AutoloaderLib.sAutoloader;
 using ZALDETIA.AutoloaderLib.sSecureServices;
-using ZALDETIA.AutoloaderLib.sBaseCamp;
 
 using System.ServiceModel;
 using System.ServiceModel.Description;

@@ -2,7 +2,6 @@ using System.Data.Common;
 using ZALDETIA.AutoloaderLib.Versioning;
 using System.Data;
 using System;
-using ZALDETIA.AutoloaderLib.DatabaseUpgrade;
 using System.Data.SqlServerCe;
 using ZALDETIA.AutoloaderLib.Shared;
 

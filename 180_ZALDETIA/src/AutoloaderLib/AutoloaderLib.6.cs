@@ -1,4 +1,5 @@
 using System;
+using ZALDETIA.AutoloaderLib.Shared;
 using System.Collections;
 using System.IO;
 using System.Xml;
@@ -10,10 +11,7 @@ using System.Security.Cryptography;
 using System.Text;
 using System.Management;
 using System.Net.Mail;
-using ZALDETIA.Autoloader;
-using Xceed.Compression;
 using Xceed.Zip;
-using Xceed.FileSystem;
 using System.Data.SqlServerCe;
 using System.Net.NetworkInformation;
 using System.Security.Cryptography.X509Certificates;
@@ -75,10 +73,10 @@ namespace ZALDETIA.AutoloaderLib
                 return false;
             else
             {
-                ZALDETIA.Autoloader.AutoloaderReturnCode RetCode =
+                AutoloaderReturnCode RetCode =
                     m_oDataAccessModule.GetApplicationName(ref ApplicationName, applicationID, UpdateServer, SessionID);
 
-                if (RetCode == ZALDETIA.Autoloader.AutoloaderReturnCode.SUCCESS)
+                if (RetCode == AutoloaderReturnCode.Success)
                     return true;
             }
 
@@ -758,7 +756,7 @@ namespace ZALDETIA.AutoloaderLib
             try
             {
                 clsMachineInfo machineInfo = new clsMachineInfo();
-                machineInfo.GetOperatingSystemInfo();
+                MachineInfoFiller.GetOperatingSystemInfo(machineInfo);
                 windowsDriveLetter = machineInfo.WindowsDirectory.Substring(0, 2);
                 // When the program sits on the Windows drive, the drive of a configured
                 // RootDirectory wins instead, so machine details describe the install location.
@@ -776,7 +774,7 @@ namespace ZALDETIA.AutoloaderLib
             }
 
             clsMachineInfo oMachineInfo = new clsMachineInfo(rootDriveLetter, windowsDriveLetter);
-            oMachineInfo.GetMachineInformation();
+            MachineInfoFiller.GetMachineInformation(oMachineInfo);
             return oMachineInfo;
         }
 
@@ -791,14 +789,14 @@ namespace ZALDETIA.AutoloaderLib
                 if (!IsSessionIdValid())
                     return;
 
-                ZALDETIA.Autoloader.AutoloaderReturnCode returnCode;
+                AutoloaderReturnCode returnCode;
 
                 returnCode = m_oDataAccessModule.AddMachineInfo(userID, machineID, machineName, machineInfo, UpdateServer, sessionID, internalIPAddress);
 
                 // Alert UI that status is good, will allow UI to show internal options
                 m_oDataAccessModule.IsInternalUser = IsUserInternal(userID);
 
-                if (returnCode != ZALDETIA.Autoloader.AutoloaderReturnCode.SUCCESS)
+                if (returnCode != AutoloaderReturnCode.Success)
                     PostMessageToLogFile("Failed to send machine information to the server!", "AutoloaderLib.SendMachineInformation");
             }
             catch (Exception e)
@@ -818,10 +816,10 @@ namespace ZALDETIA.AutoloaderLib
                 if (!IsSessionIdValid())
                     return;
 
-                ZALDETIA.Autoloader.AutoloaderReturnCode returnCode;
+                AutoloaderReturnCode returnCode;
                 returnCode = m_oDataAccessModule.AddDownloadInfo(userID, machineID, autoloaderStatus, avgTransferRate, UpdateServer, sessionID, AutoloaderErrorDetail, CacheRole, UpgraderVersion);
                 
-                if (returnCode != ZALDETIA.Autoloader.AutoloaderReturnCode.SUCCESS)
+                if (returnCode != AutoloaderReturnCode.Success)
                     PostMessageToLogFile("Failed to send download information to the server!", "AutoloaderLib.SendDownloadInformation");
             }
             catch (Exception e)
@@ -832,7 +830,7 @@ namespace ZALDETIA.AutoloaderLib
 
         public bool AddNewConfigurator(ConfiguratorStruct oCS)
         {
-            ZALDETIA.Autoloader.AutoloaderReturnCode returnCode;
+            AutoloaderReturnCode returnCode;
             string[] newConfiguratorData = null;
 
             if (m_oDataAccessModule == null)
@@ -846,7 +844,7 @@ namespace ZALDETIA.AutoloaderLib
 
                 returnCode = m_oDataAccessModule.GetServerConfigurator(ref newConfiguratorData, oCS.ConfiguratorID, UpdateServer, SessionID);
                 // A null payload counts as failure even when the return code is SUCCESS.
-                if (returnCode != ZALDETIA.Autoloader.AutoloaderReturnCode.SUCCESS || newConfiguratorData == null)
+                if (returnCode != AutoloaderReturnCode.Success || newConfiguratorData == null)
                 {
                     PostMessageToLogFile("Failed to read NEW Configurator information to the server!", "AutoloaderLib.AddNewConfigurator");
                     return false;
@@ -1035,7 +1033,7 @@ namespace ZALDETIA.AutoloaderLib
 
             // A remote login for this server skips re-authentication. Otherwise a fresh sign-in
             // replaces SessionID on every call.
-            if (LoggedInRemotely(bestServer))
+            if (m_oDataAccessModule.IsLoggedInRemotely(bestServer, SessionID))
                 return true;
 
             Guid userID = Guid.Empty;

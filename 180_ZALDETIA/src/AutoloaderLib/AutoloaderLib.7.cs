@@ -1,14 +1,9 @@
 using System;
+using ZALDETIA.UpdaterLib;
 using System.Collections.Generic;
 using System.Xml;
-using ZALDETIA.Autoloader;
-using ZALDETIA.Autoloader.BrandAuthorization;
-using ZALDETIA.Autoloader.CatalogAuthorization;
-using ZALDETIA.Autoloader.Shared;
-using ZALDETIA.Autoloader.Shared.Search;
-using ZALDETIA.Autoloader.Versioning;
-using ZALDETIA.AutoloaderDataAccessManager.RemoteDataAccessManager;
-using Xceed.Compression;
+using ZALDETIA.AutoloaderLib.Shared;
+using ZALDETIA.AutoloaderLib.Versioning;
 using Xceed.Zip;
 
 namespace ZALDETIA.AutoloaderLib
@@ -160,14 +155,19 @@ namespace ZALDETIA.AutoloaderLib
 		            // When the cache needs updating, this process tries to become the writer. The
 		            // result may instead be WaitWriteLock if another process already holds the
 		            // lock.
-		            if (code == AutoloaderCacheCode.UpdateCache)
+		            if (code == AutoloaderCacheCode.NeedWriteLock)
+		            {
 		                code = m_oDataAccessModule.GetWriteLock(ref WriteLock, FilePath, true, FileFormat);
-		            if (code == AutoloaderCacheCode.UseServer)
+		                // Holding the write lock, this process downloads from the server and fills the cache.
+		                if (code == AutoloaderCacheCode.Success)
+		                    code = AutoloaderCacheCode.None;
+		            }
+		            if (code == AutoloaderCacheCode.None)
 		            {
 		                if (ThreadHelper != null)
 		                    AutoloaderStatusThreadHelper.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus,
 		                        Resources.Strings.DownloadingFromServerAndUpdatingCache);
-		            } else if (code == AutoloaderCacheCode.WaitWriteLock)
+		            } else if (code == AutoloaderCacheCode.NeedReadLock)
 		            {
 		                if (ThreadHelper != null)
 		                    AutoloaderStatusThreadHelper.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetupSetupProgressBar,
@@ -179,15 +179,15 @@ namespace ZALDETIA.AutoloaderLib
 		                // Polls every second while another process writes the cache. The 120
 		                // second timeout counts from the last time the chunk count grew, not from
 		                // the start, so a slow but progressing writer is waited on indefinitely.
-		                while (code == AutoloaderCacheCode.WaitWriteLock)
+		                while (code == AutoloaderCacheCode.NeedReadLock)
 		                {
 		                    code = m_oDataAccessModule.GetReadLock(ref ReadLock, FilePath, FileFormat, FileCount, FileVersion, fileChunkSize, ref cacheValidationErrors, includeSubFolders);
-		                    if (code == AutoloaderCacheCode.WaitWriteLock)
+		                    if (code == AutoloaderCacheCode.NeedReadLock)
 		                    {
 		                        // i holds the last chunk count seen and j the current one. If the
 		                        // count goes from 3 to 5, the progress bar advances by 2 and the
 		                        // status shows FileCount - 5 files still to come.
-		                        if (m_oDataAccessModule.GetFileCount(ref j, FilePath, FileFormat) == AutoloaderCacheCode.NoError && j > i)
+		                        if (m_oDataAccessModule.GetFileCount(ref j, FilePath, FileFormat) == AutoloaderCacheCode.Success && j > i)
 		                        {
 		                            if (ThreadHelper != null)
 		                            {
@@ -201,7 +201,7 @@ namespace ZALDETIA.AutoloaderLib
 		                        }
 		                        if (DateTime.Now.Subtract(now).TotalSeconds > 120)
 		                        {
-		                            code = AutoloaderCacheCode.ReadTimeOut;
+		                            code = AutoloaderCacheCode.Error;
 		                        }
 		                        else
 		                        {
@@ -209,13 +209,13 @@ namespace ZALDETIA.AutoloaderLib
 		                        }
 		                    }
 		                }
-		                if (code == AutoloaderCacheCode.UseCache && ThreadHelper != null)
+		                if (code == AutoloaderCacheCode.Success && ThreadHelper != null)
 		                    AutoloaderStatusThreadHelper.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus,
 		                        Resources.Strings.UpdatingFromCache);
 		            }
                     // Only UseCache counts as success. UseServer, ReadTimeOut and any other code
                     // mean the caller downloads from the server.
-                    bIsDataValid = (code == AutoloaderCacheCode.UseCache);
+                    bIsDataValid = (code == AutoloaderCacheCode.Success);
                     if (!bIsDataValid && ThreadHelper != null)
                         AutoloaderStatusThreadHelper.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus,
                             Resources.Strings.DownloadingFromServer);
@@ -492,7 +492,7 @@ namespace ZALDETIA.AutoloaderLib
 					versioningInput.ForAutoloader = true;
 					string sVersioningOutput;
 					AutoloaderReturnCode returnCode = m_oDataAccessModule.InitializeVersioning(versioningInput.GetSerialization(), out sVersioningOutput);
-					if (returnCode == AutoloaderReturnCode.NoError)
+					if (returnCode == AutoloaderReturnCode.Success)
 					{
 						VersioningInitializationOutput versioningOutput = new VersioningInitializationOutput();
 						versioningOutput.LoadSerialization(sVersioningOutput);
@@ -581,7 +581,8 @@ namespace ZALDETIA.AutoloaderLib
 												rule.BrandID = iBrandID;
 												rule.CurrentUserHasAccessToBrand = HasAccessToBrand(iBrandID);
 												rule.AddVersionToBasePath = true;
-												GetFileChunkInfo(CombinePath(sVersionPath, sZipFileName), out rule.FileChunk, out rule.FileSize);
+												GetFileChunkInfo(CombinePath(sVersionPath, sZipFileName), out rule.FileChunk, out int iFileSize);
+												rule.FileSize = iFileSize;
 												string sRulesXml = CombinePath(RootDirectory, rule.BasePath);
 												sRulesXml = CombinePath(sRulesXml, rule.Version.ToString());
 												sRulesXml = CombinePath(sRulesXml, CentralizedFilterRuleXMLFileName);
@@ -639,8 +640,8 @@ namespace ZALDETIA.AutoloaderLib
                 {
                     string encryptedRemotePw = String.Empty;
                     string localPw = LocalDatabaseHelper.GetCenterpointLocalDBPasswordFromFile(RootDirectory + CENTERPOINT_DB_PASSWORD_FILE);
-                    if (m_oDataAccessModule.GetCenterpointDBPassword(ref encryptedRemotePw, SessionID) ==
-                        AutoloaderReturnCode.NoError)
+                    if (m_oDataAccessModule.GetCenterpointDBPassword(out encryptedRemotePw, SessionID) ==
+                        AutoloaderReturnCode.Success)
                     {
                         var cipher = new Symmetric(Symmetric.Provider.Rijndael, true) { Key = new Data(CENTERPOINT_PASSWORD_KEY) };
                         Data encryptedData = new Data(Convert.FromBase64String(encryptedRemotePw));
@@ -772,7 +773,7 @@ namespace ZALDETIA.AutoloaderLib
 						sExtension = sExtension.Substring(0, sExtension.LastIndexOf("."));
 						string sPath = @"\Centerpoint\" + sFile.Remove(sFile.LastIndexOf("\\"));
                         List<string> cacheValidationErrors = new List<string>();
-						cacheValidForSupportManifest = m_oDataAccessModule.IsCacheDataValid(sPath, sExtension, files.Count, DbDatabase.DBVersion, null, ref cacheValidationErrors, false) == AutoloaderCacheCode.UseCache;
+						cacheValidForSupportManifest = m_oDataAccessModule.IsCacheDataValid(sPath, sExtension, files.Count, DbDatabase.DBVersion, null, ref cacheValidationErrors, false) == AutoloaderCacheCode.NeedReadLock;
 					}
 				}
 			}
@@ -817,7 +818,7 @@ namespace ZALDETIA.AutoloaderLib
 		    string errMsg = null;
 			// The expected chunk count comes from the server. If that lookup fails, the cache is
 			// treated as invalid.
-			if (GetTotalFileChunk(out iFileCount, out errMsg, FileName, -1, Version))
+			if (GetTotalFileChunk(ref iFileCount, FileName, -1, Version))
 			{
 				string sPath = FileName + @"\" + Version.ToString();
 				// Derives the chunk prefix from the file name. For "\Centerpoint\Data.db" at
@@ -826,7 +827,7 @@ namespace ZALDETIA.AutoloaderLib
 				string sExtension = FileName.Substring(FileName.LastIndexOf("\\"));
 				sExtension = sExtension.Substring(0, sExtension.LastIndexOf("."));
 				sExtension += ".zip.";
-				cacheValidForFileVersion = m_oDataAccessModule.IsCacheDataValid(sPath, sExtension, iFileCount, Version, null, ref cacheValidationErrors, false) == AutoloaderCacheCode.UseCache;
+				cacheValidForFileVersion = m_oDataAccessModule.IsCacheDataValid(sPath, sExtension, iFileCount, Version, null, ref cacheValidationErrors, false) == AutoloaderCacheCode.NeedReadLock;
 			}
 			return cacheValidForFileVersion;
 		}
@@ -848,7 +849,7 @@ namespace ZALDETIA.AutoloaderLib
 									DbTable.GUID.ToString() + @"\" + IncrementalUpdate.Version;
 			string sExtension = IncrementalUpdate.Version + ".zip.";
 			return m_oDataAccessModule.IsCacheDataValid(sPath, sExtension,
-									IncrementalUpdate.ChunkCount, IncrementalUpdate.Version.ToString(), null, ref cacheValidationErrors, false) == AutoloaderCacheCode.UseCache;
+									IncrementalUpdate.ChunkCount, IncrementalUpdate.Version.ToString(), null, ref cacheValidationErrors, false) == AutoloaderCacheCode.NeedReadLock;
 		}
     }
 }

@@ -1,4 +1,5 @@
 using System;
+using ZALDETIA.UpdaterLib;
 using System.Linq;
 using System.IO;
 using System.Security.Cryptography;

@@ -95,6 +95,12 @@ namespace ZALDETIA.AutoloaderLib
         /// The lock keeps writes from different threads in this instance from interleaving. The
         /// file is opened and closed for each message.
         /// </summary>
+        /// <summary>An error's line is marked as one.</summary>
+        public void PostMessage(string errorDescription, string errorSource, bool isError)
+        {
+            PostMessage((isError ? "ERROR: " : "") + errorDescription, errorSource);
+        }
+
         public void PostMessage(string errorDescription, string errorSource)
         {
             lock (m_oLocker)

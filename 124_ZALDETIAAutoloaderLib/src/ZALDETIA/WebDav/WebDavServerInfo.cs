@@ -16,6 +16,8 @@ namespace ZALDETIA.WebDav
 {
     internal enum RequestContexts { List = 0, DownloadFile, Delete, UploadFile, Purge, CreateDirectory };
     internal enum GlobalCacheHTTPRequestContentTypes { Text_XML = 0, Application_X_WWW_FORM_URLENCODED };
+    public enum CDNTypes { None, CacheFly };
+    public enum TargetURLType { GDC = 0, CDN, CacheFlyAPI };
 
     /// <summary>
     /// Shared between the calling thread and the async callbacks of one request; the caller blocks

@@ -18,6 +18,8 @@ namespace ZALDETIA.AutoloaderUpdater
 
     using Compression = System.IO.Compression;
     using AutoloaderLib.Credentials;
+    using UserInfo = ZALDETIA.AutoloaderLib.Credentials.UserInfo;
+    using Resources = ZALDETIA.AutoloaderLib.Resources;
 
     /// <summary>Securely and efficiently updates Autoloader. When upgrading CenterPoint, TouchQuote or other applications via Autoloader, AutoloaderUpdater also downloads any required changes to Autoloader itself.</summary>
     [SupportIPCCredentials]
@@ -333,7 +335,7 @@ namespace ZALDETIA.AutoloaderUpdater
                     //Make Sure We Are Not Running This From the Server Rather Than On a Client
                     try
                     {
-                        if (new FileInfo(Assembly.GetExecutingAssembly().Location.Substring(0, Assembly.GetExecutingAssembly().Location.LastIndexOf('\\')) + "\\check.ontheserver").Exists)
+                        if (new FileInfo(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location) + "\\check.ontheserver").Exists)
                         {
 
                             sMessage = "AutoloaderUpdater can only be run from a client directory.";
@@ -716,7 +718,7 @@ namespace ZALDETIA.AutoloaderUpdater
                 {
                     string strLegacyEmployeeID;
 
-                    AutoloaderPerformanceData PerformanceData = AutoloaderPerformanceData.GetPerformanceObject(ApplicationDirectory, Guid.Empty, out strLegacyEmployeeID);
+                    AutoloaderPerformanceData PerformanceData = AutoloaderPerformanceData.GetPerformanceObject(ApplicationDirectory, Guid.Empty, out strLegacyEmployeeID, null);
                     PerformanceData.AddOperation(OperationType.ApplyAutoloaderUpdaterUpdates, Convert.ToInt32(AutoloaderUpdaterOperationSubTypeOffset.Run) + Convert.ToInt32(Context));
                     if (FailureCode != AutoloaderUpdaterFailureCodes.None)
                     {
@@ -2080,7 +2082,7 @@ namespace ZALDETIA.AutoloaderUpdater
                 bar = new System.ServiceModel.EndpointAddress(this.UpdateServer);
             }
 
-            return AutoloaderLib.IAutoloaderServicesWCFStatic.CreateIAutoloaderServicesWCF(this.m_bWCFHttpsViaProxy, foo, bar);
+            return IAutoloaderServicesWCFStatic.CreateIAutoloaderServicesWCF(this.m_bWCFHttpsViaProxy, foo, bar);
         }
 
     }

@@ -1,0 +1,11 @@
+namespace WeltaRia
+{
+    /// <summary>
+    /// A process that the library runs over the local database after its schema updates, such as PostProcess
+    /// (missing from the first commit; written from PostProcess and its caller).
+    /// </summary>
+    public interface IAutoloaderProcess
+    {
+        bool RunProcess(string databaseLocation, string sRowsUpdaterXmlFile, string sSchemaUpdaterXmlFile, int FirstVersionToApply, int LastVersionToApply, int SetNumber, ZALDETIA.AutoloaderLib.ApplyingDBSchemaUpdateCallback ApplyingDBSchemaUpdateCallback, string Password = null);
+    }
+}
