@@ -1,5 +1,5 @@
 using System;
-using ZALDETIA.UpdaterLib;
+using WeltaRia.WebCommon.Encryption;
 using ZALDETIA.Autoloader;
 using System.Collections.Generic;
 using System.Management;

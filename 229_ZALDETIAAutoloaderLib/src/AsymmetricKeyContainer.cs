@@ -1,4 +1,4 @@
-using ZALDETIA.UpdaterLib;
+using WeltaRia.WebCommon.Encryption;
 
 namespace ZALDETIA.AutoloaderLib {
     /// <summary>

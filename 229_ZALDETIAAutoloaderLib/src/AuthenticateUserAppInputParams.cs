@@ -1,5 +1,5 @@
 using System;
-using ZALDETIA.UpdaterLib;
+using WeltaRia.WebCommon.Encryption;
 using System.Text;
 using System.Globalization;
 

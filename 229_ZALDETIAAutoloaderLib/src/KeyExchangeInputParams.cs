@@ -13,7 +13,7 @@ namespace ZALDETIA.AutoloaderLib {
         /// Instantiates both input params and out params
         /// </summary>
         public KeyExchangeInputParams( ) {
-            ClientPublicKey = new UpdaterLib.Asymmetric.PublicKey( );
+            ClientPublicKey = new WeltaRia.WebCommon.Encryption.Asymmetric.PublicKey( );
         }
         
         /// <summary>
@@ -76,7 +76,7 @@ namespace ZALDETIA.AutoloaderLib {
                 if ( childNode.NodeType == XmlNodeType.Element ) {
                     switch ( childNode.Name ) {
                         case "ClientPublicKey":
-                            ClientPublicKey = new UpdaterLib.Asymmetric.PublicKey( childNode.InnerText );
+                            ClientPublicKey = new WeltaRia.WebCommon.Encryption.Asymmetric.PublicKey( childNode.InnerText );
                             break;
                     }
                 }
@@ -87,7 +87,7 @@ namespace ZALDETIA.AutoloaderLib {
         /// <summary>
         /// Gets or sets client public key.
         /// </summary>
-        public UpdaterLib.Asymmetric.PublicKey ClientPublicKey {
+        public WeltaRia.WebCommon.Encryption.Asymmetric.PublicKey ClientPublicKey {
             get;
             set;
         }

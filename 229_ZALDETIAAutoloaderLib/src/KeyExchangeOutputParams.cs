@@ -1,4 +1,4 @@
-using ZALDETIA.UpdaterLib;
+using WeltaRia.WebCommon.Encryption;
 using System;
 using System.Text;
 using System.Xml;
@@ -107,7 +107,7 @@ namespace ZALDETIA.AutoloaderLib {
                             this.ReturnCode = ( AutoloaderReturnCode )returnCode;
                             break;
                         case "ServerPublicKey":
-                            this.ServerPublicKey = new ZALDETIA.UpdaterLib.Asymmetric.PublicKey( childNode.InnerText );
+                            this.ServerPublicKey = new WeltaRia.WebCommon.Encryption.Asymmetric.PublicKey( childNode.InnerText );
                             break;
                         case "ServerTimestamp":
                             this.ServerTimestamp = DateTime.ParseExact( childNode.InnerText, "yyyy-MM-dd HH:mm:ss.ffffff", fp );
@@ -136,7 +136,7 @@ namespace ZALDETIA.AutoloaderLib {
         /// <summary>
         /// The part of server public key that can be used directly by the client API.
         /// </summary>
-        public ZALDETIA.UpdaterLib.Asymmetric.PublicKey ServerPublicKey {
+        public WeltaRia.WebCommon.Encryption.Asymmetric.PublicKey ServerPublicKey {
             get;
             set;
         }

@@ -1,4 +1,4 @@
-using ZALDETIA.UpdaterLib;
+using WeltaRia.WebCommon.Encryption;
 using System;
 using System.Text;
 using System.Xml;

@@ -9,7 +9,13 @@ namespace WeltaRia.WebCommon.Encryption
         /// <summary>The public half of a key pair, as the framework's key XML.</summary>
         public class PublicKey
         {
+            public PublicKey() { }
+
+            public PublicKey(string xml) { Xml = xml; }
+
             public string Xml;
+
+            public string ToXml() { return Xml; }
         }
 
         /// <summary>The whole key pair, as the framework's key XML.</summary>

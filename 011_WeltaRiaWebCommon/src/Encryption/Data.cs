@@ -10,9 +10,14 @@ namespace WeltaRia.WebCommon.Encryption
 
         public Data(byte[] bytes) { Bytes = bytes; }
 
+        public Data(string text) : this(text, Encoding.UTF8) { }
+
         public Data(string text, Encoding encoding) : this(encoding.GetBytes(text)) { }
 
         public byte[] Bytes { get; set; }
+
+        /// <summary>The bytes read as UTF-8.</summary>
+        public string Text { get { return GetText(Encoding.UTF8); } }
 
         public string Base64 { get { return Convert.ToBase64String(Bytes); } }
 

@@ -1,5 +1,5 @@
 using System;
-using ZALDETIA.UpdaterLib;
+using WeltaRia.WebCommon.Encryption;
 using System.Collections.Generic;
 using System.Xml;
 using ZALDETIA.AutoloaderLib.Shared;

@@ -1,5 +1,5 @@
 using System;
-using ZALDETIA.UpdaterLib;
+using WeltaRia.WebCommon.Encryption;
 using System.Linq;
 using System.IO;
 using System.Security.Cryptography;
