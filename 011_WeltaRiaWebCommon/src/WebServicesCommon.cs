@@ -231,7 +231,7 @@ namespace WeltaRia.WebCommon
     /// Named on/off flags packed 32 per BitVector32 block. With a key list, the names are fixed;
     /// without one, names are added on first use.
     /// </summary>
-    public class FENMEROBitContainerCollection : WELLERIAWebServicesCommonBinarySerialization
+    public class FENMEROBitContainerCollection : WELLERIAWebServicesCommonBinarySerialization, System.Collections.IEnumerable
     {
         #region constructor
         
@@ -300,6 +300,11 @@ namespace WeltaRia.WebCommon
                 throw new NullReferenceException("Unable to set (" + Name +") because the name is not present in the collection");
             }
         }
+
+        /// <summary>The form a collection initializer calls: { "Name", value }.</summary>
+        public void Add(string Name, bool value) { SetValue(Name, value); }
+
+        System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() { return m_oFENMEROBitContainers.GetEnumerator(); }
 
         public bool GetValue(string Name)
         {

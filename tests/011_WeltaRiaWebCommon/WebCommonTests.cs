@@ -88,6 +88,33 @@ namespace Suite.Tests
         }
 
         [Fact]
+        public void Objects_ListsAndNullables_ReadBackWithTheirTypes()
+        {
+            var when = new DateTime(2026, 12, 14, 8, 30, 0, DateTimeKind.Local);
+            var writer = new SerializationWriter();
+            writer.WriteObject(1.5f);
+            writer.WriteObject(DayOfWeek.Friday);
+            writer.WriteObject(new[] { new byte[] { 1 }, null });
+            writer.WriteNullable((int?)null);
+            writer.WriteNullable((double?)2.25);
+            writer.Write(when);
+            writer.Write(new List<int> { 3, 4 });
+            writer.Write(new object[] { "a", null });
+            writer.Write(new Dictionary<int, string> { { 1033, "Door" } });
+
+            var reader = new SerializationReader(SerializationWriter.ReturnData(writer, false));
+            Assert.Equal(1.5f, (float)reader.ReadObject());
+            Assert.Equal(DayOfWeek.Friday, (DayOfWeek)reader.ReadObject());
+            Assert.Equal(new byte[] { 1 }, ((byte[][])reader.ReadObject())[0]);
+            Assert.Null(reader.ReadNullableInt32());
+            Assert.Equal(2.25, reader.ReadNullableDouble());
+            Assert.Equal(when, reader.ReadDateTime());
+            Assert.Equal(new List<int> { 3, 4 }, reader.ReadList<int>());
+            Assert.Equal(new[] { "a", null }, reader.ReadStringArray());
+            Assert.Equal("Door", reader.ReadDictionary<int, string>()[1033]);
+        }
+
+        [Fact]
         public void EncryptedFile_WritesAndReadsBack()
         {
             string plain = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".htm");
