@@ -197,6 +197,13 @@ namespace WeltaRia.WebCommon
         /// All set has no other flag set.
         /// </summary>
         All = 256,
+        EditEverything = 512,
+        Edit = 1024,
+        Duplicate = 2048,
+        Download = 4096,
+        Order = 8192,
+        Print = 16384,
+        Email = 32768,
     }
 
     public struct Margin
@@ -244,6 +251,7 @@ namespace WeltaRia.WebCommon
         NotSet = 0,
         DealerPrice,
         ListPrice,
+        TwoStepPrice,
     }
 
     public interface IOwnedDataSerializable
@@ -284,7 +292,8 @@ namespace WeltaRia.WebCommon
         /// <summary>
         /// This value is for creating testing data with a backward-compatible customized milestone. It is not recommended for other uses.
         /// </summary>
-        CustomOriginallySHA512
+        CustomOriginallySHA512,
+        MD5_Cannonical_BOM_XML
     }
 
     public enum QuoteHashCodeTypeVersion

@@ -12,6 +12,9 @@ namespace WeltaRia.WebCommon
         /// <summary>Reads the body whose length the first 4 bytes give.</summary>
         public SerializationReader(byte[] data) : base(new MemoryStream(data, 4, BitConverter.ToInt32(data, 0))) { }
 
+        /// <summary>Reads a body from the stream as it stands, as a file writer wrote it.</summary>
+        public SerializationReader(Stream stream) : base(stream) { }
+
         public short ReadOptimizedInt16() { return (short)Read7BitEncodedInt(); }
 
         public int ReadOptimizedInt32() { return Read7BitEncodedInt(); }

@@ -13,6 +13,9 @@ namespace WeltaRia.WebCommon
     {
         public SerializationWriter() : base(new MemoryStream()) { }
 
+        /// <summary>Writes the body straight into the file.</summary>
+        public SerializationWriter(string fileLocation) : base(File.Create(fileLocation)) { }
+
         public void WriteOptimized(short value) { Write7BitEncodedInt(value); }
 
         public void WriteOptimized(int value) { Write7BitEncodedInt(value); }
@@ -138,6 +141,11 @@ namespace WeltaRia.WebCommon
         {
             if (CalledFromParent)
                 return null;
+            if (!(writer.BaseStream is MemoryStream))
+            {
+                writer.Flush();
+                return null;
+            }
             byte[] data = writer.ToArray();
             writer.Close();
             return data;

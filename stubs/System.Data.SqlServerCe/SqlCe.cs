@@ -79,6 +79,7 @@ namespace System.Data.SqlServerCe
         public SqlCeParameter() { Inner = new SQLiteParameter(); }
         public SqlCeParameter(string name, object value) { Inner = new SQLiteParameter(name, value); }
         public SqlCeParameter(string name, SqlDbType type) { Inner = new SQLiteParameter(name); }
+        public SqlDbType SqlDbType { get; set; }
         public override DbType DbType { get => Inner.DbType; set => Inner.DbType = value; }
         public override ParameterDirection Direction { get => Inner.Direction; set => Inner.Direction = value; }
         public override bool IsNullable { get => Inner.IsNullable; set => Inner.IsNullable = value; }

@@ -9,7 +9,8 @@ namespace WeltaRia.WebCommon.Encryption
     {
         public enum Provider
         {
-            Rijndael
+            Rijndael,
+            TripleDES
         }
 
         private readonly SymmetricAlgorithm m_oAlgorithm;
@@ -20,7 +21,7 @@ namespace WeltaRia.WebCommon.Encryption
         /// </summary>
         public Symmetric(Provider provider, bool useDefaultInitializationVector)
         {
-            m_oAlgorithm = new RijndaelManaged();
+            m_oAlgorithm = provider == Provider.TripleDES ? (SymmetricAlgorithm)new TripleDESCryptoServiceProvider() : new RijndaelManaged();
             if (useDefaultInitializationVector)
                 m_oAlgorithm.IV = new byte[m_oAlgorithm.BlockSize / 8];
         }
