@@ -1,6 +1,5 @@
 #region Using directives
 
-using ZALDETIA.CommonLibrary.Common;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -8,7 +7,6 @@ using System.Drawing;
 using System.Text;
 using System.Windows.Forms;
 
-using ZALDETIA.Services;
 #endregion
 
 namespace ZALDETIA.CommonLibrary

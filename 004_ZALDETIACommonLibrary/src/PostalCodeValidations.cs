@@ -1,9 +1,5 @@
 #region Using Directives
 
-using ZALDETIA.CommonLibrary.Common;
-using ZALDETIA.CommonUI.Common;
-using ZALDETIA.Services;
-using ZALDETIA.Services.Data;
 using System;
 using System.Data;
 using System.Drawing;

@@ -1,4 +1,5 @@
 using System.Windows.Forms;
+using System.Windows.Forms.Design;
 
 namespace ZALDETIA.CommonLibrary
 {

@@ -8,7 +8,7 @@ using System.Text;
 using System.IO;
 using System.Drawing.Drawing2D;
 using System.Web;
-using ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic;
+using static ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic;
 using Microsoft.Web.WebView2.Core;
 
 namespace ZALDETIA.CommonLibrary
@@ -203,7 +203,7 @@ namespace ZALDETIA.CommonLibrary
 
                 string linkTag = Convert.ToString(link.Tag).TrimEnd(new char[] { '/', '\\' });
                 // Track Link in Performance Log
-                AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(PerformanceData.OperationType.TrainingMenuLinkClick, false, (ConfiguratorTypes)(-1), null, false, linkTag);
+                AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(PerformanceData.OperationType.TrainingLinkUsed, false, (ConfiguratorTypes)(-1), null, false, linkTag);
 
                 // If we are traveling to our main website add a token to the url
                 if (linkTag.ToLower().Contains(c_FENMEROWebsite))

@@ -112,7 +112,7 @@ namespace ZALDETIA.CommonLibrary
         public static void UpdateListViewItemStatus(ListView ListView, ListViewItem Item, TrainingStatus NewStatus)
         {
             //Update the styles for the selected item
-            if (NewStatus == TrainingStatus.Disabled)
+            if (NewStatus == TrainingStatus.Inactive)
             {
                 Item.ForeColor = SystemColors.GrayText;
                 // A new Font is built from the list's family and size: italic for disabled items,

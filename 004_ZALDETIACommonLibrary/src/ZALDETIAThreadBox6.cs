@@ -202,7 +202,7 @@ namespace ZALDETIA.CommonLibrary
 
             // Runs the work on a thread-pool thread. The token is not given to Task.Run, so the
             // work itself must check it.
-            Task.Run(new Action(BackgroundRoutine));
+            System.Threading.Tasks.Task.Run(new Action(BackgroundRoutine));
         }
 
         /// <summary>

@@ -786,7 +786,7 @@ namespace ZALDETIA.CommonLibrary
 
             if (lineItem.DealerIsTaxable)
             {
-                TaxCalculationTypes taxCalculation = (IsTax1) ? TaxCalculationTypes.Tax1 : TaxCalculationTypes.Tax2;
+                TaxCalculationTypes taxCalculation = (IsTax1) ? TaxCalculationTypes.Tax1Only : TaxCalculationTypes.Tax2Only;
 
 
                 // The line tax is (dealer price - line discount) * rate% * quantity. Freight,
@@ -997,12 +997,12 @@ namespace ZALDETIA.CommonLibrary
                 // lines always take this path.
                 if (twoStepQuote && oLI.ConfiguratorType != ConfiguratorTypes.ManualLineForContractor)
                 {
-                    oLI.CustomerPrice = ComputeCustomerPrice(oLI, oLI.MarkupAmt, oLI.MarkupPct, true, true, eMarkupType, QuoteTypes.TwoStep, false, TwoStepCompanyMarkupPriceTypes.None);
+                    oLI.CustomerPrice = ComputeCustomerPrice(oLI, oLI.MarkupAmt, oLI.MarkupPct, true, true, eMarkupType, QuoteTypes.TwoStep, false, TwoStepCompanyMarkupPriceTypes.NotSet);
                     oLI.CustomerExtendedPrice = ComputeExtendedPrice(oLI.Quantity, oLI.CustomerPrice);
                 }
                 else if (oLI.ConfiguratorType == ConfiguratorTypes.ManualLineForContractor)
                 {
-                    oLI.CustomerPrice = ComputeCustomerPrice(oLI, oLI.MarkupAmt, oLI.MarkupPct, true, true, eMarkupType, QuoteTypes.TwoStep, !twoStepQuote, TwoStepCompanyMarkupPriceTypes.None);
+                    oLI.CustomerPrice = ComputeCustomerPrice(oLI, oLI.MarkupAmt, oLI.MarkupPct, true, true, eMarkupType, QuoteTypes.TwoStep, !twoStepQuote, TwoStepCompanyMarkupPriceTypes.NotSet);
                     oLI.CustomerExtendedPrice = ComputeExtendedPrice(oLI.Quantity, oLI.CustomerPrice);
                 }
 

@@ -5,7 +5,7 @@ namespace ZALDETIA.CommonLibrary
     /// <summary>
     /// Binary-serializable list of BaseLineData records.
     /// </summary>
-    public class BaseLineDataList : WeltaRia.WebCommon.WELLERIABinarySerializationList<BaseLineData>
+    public class BaseLineDataList : WELLERIABinarySerializationList<BaseLineData>
     {
         private const Int16 m_BinarySerializeVersion = 1;
 

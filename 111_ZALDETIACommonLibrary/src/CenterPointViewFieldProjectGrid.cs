@@ -1,5 +1,4 @@
 using System;
-using ZALDETIA.Framework.UDF;
 using CommonLibraryResources;
 using ZALDETIA.CommonLibrary.Quotation;
 using System.Xml;

@@ -4,8 +4,6 @@ using System.Data.OleDb;
 using WeltaRia.WebCommon;
 using CommonLibraryResources;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.Framework.UDF;
-using ZALDETIA.WebServicesCommon.Common;
 
 namespace ZALDETIA.CommonLibrary
 {

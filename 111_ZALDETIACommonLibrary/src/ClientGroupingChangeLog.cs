@@ -7,7 +7,7 @@ using System.Globalization;
 
 namespace ZALDETIA.CommonLibrary
 {
-    public class ClientGroupingChangeLog : WeltaRia.WebCommon.WELLERIABinarySerialization
+    public class ClientGroupingChangeLog : WELLERIABinarySerialization
     {
         #region Constants for Xml
 
@@ -728,7 +728,7 @@ namespace ZALDETIA.CommonLibrary
             writer.Write(Details);
             writer.Write(Summary);
 
-            return writer.ReturnData(CalledFromParent);
+            return WeltaRia.WebCommon.SerializationWriter.ReturnData(writer, CalledFromParent);
         }
 
         protected override void LoadBinarySerialization(WeltaRia.WebCommon.SerializationReader reader, bool CalledFromParent)

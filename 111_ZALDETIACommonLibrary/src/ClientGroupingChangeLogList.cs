@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Data.Common;
 using System.Xml;
 using WeltaRia.WebCommon;
-using WeltaRia.WebCommon.DAL;
 using TraceTool;
 
 namespace ZALDETIA.CommonLibrary

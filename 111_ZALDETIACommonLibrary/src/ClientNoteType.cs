@@ -6,7 +6,7 @@ using System.Xml;
 namespace ZALDETIA.CommonLibrary
 {
     [Serializable()]
-    public class ClientNoteType : WeltaRia.WebCommon.WELLERIABinarySerialization
+    public class ClientNoteType : WELLERIABinarySerialization
     {
         private ClientNoteTypes m_eClientNoteType;
         private string m_sName;

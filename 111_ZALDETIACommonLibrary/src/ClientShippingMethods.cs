@@ -1,5 +1,6 @@
 using System;
 using System.Xml;
+using WeltaRia.WebCommon;
 
 namespace ZALDETIA.CommonLibrary
     {

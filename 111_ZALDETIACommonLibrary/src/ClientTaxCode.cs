@@ -11,10 +11,6 @@ namespace ZALDETIA.CommonLibrary
 	/// change.
 	/// </summary>
 	public enum ClientTaxCodeGroups : int {GroupOne=1,GroupTwo=2,GroupThree=3};
-	/// <summary>
-	/// Stored as integers in both serialized forms, so existing numbers must stay fixed.
-	/// </summary>
-	public enum TaxCalculationTypes : int {NonTaxable=1,Taxable=2,CalculateFromItem=3};
 
 	/// <summary>
 	/// This object stores data about a tax code.

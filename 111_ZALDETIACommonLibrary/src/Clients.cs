@@ -715,7 +715,7 @@ namespace ZALDETIA.CommonLibrary
 		/// <param name="bWhereAdded">Boolean stating if the word WHERE has been added already</param>
 		/// <returns></returns>
 		public static void GetWhereCondition( ref string cmdString, SqlSearchList searchFields, ref bool bWhereAdded, bool bSearchShipAddresses, DataProviderType providerType ) {
-			foreach( var field in searchFields ) {
+			foreach( SqlSearch field in searchFields ) {
 				if( !bWhereAdded ) {
 					cmdString += " WHERE";
 					bWhereAdded = true;

@@ -1,5 +1,4 @@
 using Microsoft.VisualBasic;
-using RenderControl;
 using System.Data.SqlClient;
 using ZALDETIA.CommonLibrary;
 

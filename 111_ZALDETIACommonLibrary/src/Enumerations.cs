@@ -367,7 +367,8 @@ namespace ZALDETIA.CommonLibrary
 
     public enum TranslationTables
     {
-        CustomerPriceItems
+        CustomerPriceItems,
+        ImportDefinition
     }
 
     public enum TaxExemptChanges

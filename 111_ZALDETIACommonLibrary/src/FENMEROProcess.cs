@@ -5,7 +5,7 @@ using System.IO;
 using System.Linq;
 using System.Text;
 using System.Threading;
-using ZALDETIA.CommonLibrary.Credentials;
+using ZALDETIA.AutoloaderLib.Credentials;
 
 namespace ZALDETIA.CommonLibrary
 {

@@ -1,7 +1,6 @@
 using System.Windows.Forms;
 using System.Windows;
 using Ionic.Zip;
-using ZALDETIA.CommonLibraryResources;
 
 namespace ZALDETIA.CommonLibrary
 {

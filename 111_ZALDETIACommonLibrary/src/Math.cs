@@ -3,7 +3,7 @@ using System;
 namespace ZALDETIA.CommonLibrary
 {
     // Extensions to the standard Framework Math class.
-    public class Math
+    public class MathExtensions
     {
         /// <summary>
         /// Clamps a value: BoundF(5, 0, 3) gives 3. When fMin is above fMax, fMin wins.

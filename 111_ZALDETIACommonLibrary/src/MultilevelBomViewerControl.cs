@@ -8,7 +8,6 @@ using ZALDETIA.CommonLibrary.Scheduling;
 using System.Text;
 using System.Windows.Forms;
 using System.Xml;
-using ZALDETIA.CommonLibrary.WebService.Reference;
 using System.Data.SqlClient;
 
 

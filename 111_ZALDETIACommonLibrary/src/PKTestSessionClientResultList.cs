@@ -6,7 +6,7 @@ namespace ZALDETIA.CommonLibrary
     ///  An in memory collection of <see cref="PKTestSessionClientResult"/> objects to designate the current client test result for each testcase in a given test session ID. This lits
     ///  holds <see cref="PKTestSessionClientResult"/> for ALL testcases in a give testsession ID.
     /// </summary>
-    public class PKTestSessionClientResultList : WeltaRia.WebCommon.WELLERIABinarySerializationList<PKTestSessionClientResult>
+    public class PKTestSessionClientResultList : WELLERIABinarySerializationList<PKTestSessionClientResult>
     {
         /// <summary>
         /// Declared but not read in this class; the version reported to the base list is the

@@ -1255,6 +1255,7 @@ namespace ZALDETIA.CommonLibrary
 
 	public enum QuoteAttachmentSource
 	{
+		unknown = -1,
 		CenterPoint,
 		TouchQuote,
 		/// <summary>

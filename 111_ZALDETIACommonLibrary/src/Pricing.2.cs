@@ -285,7 +285,7 @@ namespace ZALDETIA.CommonLibrary
                     // Best takes one percentage from the matching codes, while Sum adds them. The
                     // multiplier is 1 + percentage, so a positive value raises the price above the
                     // dealer price.
-                    DiscountCodePercentageType discountCodePercentageType = useBestDiscountCodePercentage ? DiscountCodePercentageType.Best : DiscountCodePercentageType.Sum;
+                    DiscountCodePercentageType discountCodePercentageType = useBestDiscountCodePercentage ? DiscountCodePercentageType.UseHighestValue : DiscountCodePercentageType.UseSum;
 
                     foreach (clsNameValueVisible dealerPricingMod in line.PricingModifiers)
                     {
@@ -370,7 +370,7 @@ namespace ZALDETIA.CommonLibrary
                     if (!usingMarkup && line.CustomerListPrice != 0)
                     {
                         double priceModValueSubtotal = 0;
-                        DiscountCodePercentageType discountCodePercentageType = useBestDiscountCodePercentage ? DiscountCodePercentageType.Best : DiscountCodePercentageType.Sum;
+                        DiscountCodePercentageType discountCodePercentageType = useBestDiscountCodePercentage ? DiscountCodePercentageType.UseHighestValue : DiscountCodePercentageType.UseSum;
                         line.PricingModifiersCustomerBase.Clear();
 
                         double multiplier;
@@ -551,9 +551,9 @@ namespace ZALDETIA.CommonLibrary
                     double addend;
                     double multiplier;
                     CustomerPriceItem.Types type;
-                    DetermineModValueAdderAndMultiplier(priceItems, associatedCodes, usedDiscountCodes, typeSpecific: true, 
-                                                        modValueAdder: out addend, modValueMultiplier: out multiplier, 
-                                                        determinedType: out type);
+                    DetermineModValueAdderAndMultiplier(priceItems, associatedCodes, usedDiscountCodes, includeTieredPromotions: true, 
+                                                        adder: out addend, multiplier: out multiplier, 
+                                                        chosenType: out type);
                     double modifierPrice = GetPriceModValueForPriceItemType(dealerPricingMod, type, addend, multiplier); 
                     if (clsQuotation.RoundPricesBeforeStoring)
                     {
@@ -701,8 +701,8 @@ namespace ZALDETIA.CommonLibrary
                     CustomerPriceItem.Types type;
                     Dictionary<CustomerPriceItem, double> assocPromotionalPriceItems = DetermineModValueAdderAndMultiplier(promotionalPriceItems,
                                                                                        associatedCodes, usedDiscountCodes,
-                                                                                       typeSpecific: true, modValueAdder: out addend,
-                                                                                       modValueMultiplier: out multiplier, determinedType: out type);
+                                                                                       includeTieredPromotions: true, adder: out addend,
+                                                                                       multiplier: out multiplier, chosenType: out type);
                     double modifierPrice = GetPriceModValueForPriceItemType(promoMod, type, addend, multiplier);
                     clsNameValueVisible nonPromoMod = nonPromoMods[i];
 
@@ -898,7 +898,7 @@ namespace ZALDETIA.CommonLibrary
                     // Markup types are based on dealer prices, so they work on a clone: writing
                     // dealer values into the line's own modifiers would corrupt the list prices.
                     basePriceMods = (clsNameValueVisibleList)lineItem.PricingModifiers.Clone();
-                    Dictionary<string, ModGroup> modGroups = DeterminePriceModGroupingForMarkup(lineItem, useParentOfAutoModifyForChild: false, basePriceMods);
+                    Dictionary<string, ModGroup> modGroups = DeterminePriceModGroupingForMarkup(lineItem, supportsDiscountWithNoMod: false, basePriceMods);
                     foreach (clsNameValueVisible pricingMod in basePriceMods)
                     {
                         pricingMod.ValueD = GetModDealerPrice(lineItem, pricingMod, modGroups);

@@ -715,11 +715,11 @@ namespace ZALDETIA.CommonLibrary
                 }
                 else
                 {
-                    if (twoStepBasePriceType == TwoStepCompanyMarkupPriceTypes.CompanyPrice)
+                    if (twoStepBasePriceType == TwoStepCompanyMarkupPriceTypes.DealerPrice)
                     {
                         return oLI.DealerPrice;
                     }
-                    else if (twoStepBasePriceType == TwoStepCompanyMarkupPriceTypes.CompanyListPrice)
+                    else if (twoStepBasePriceType == TwoStepCompanyMarkupPriceTypes.ListPrice)
                     {
                         return oLI.ListPrice;
                     }

@@ -1,16 +1,10 @@
 using System;
 using System.ComponentModel;
 using System.Xml;
-using ZALDETIA.CrossCutting.DataConvert;
-using ZALDETIA.Language;
 using ZALDETIA.CommonLibrary.Quotation;
 using System.Xml.Serialization;
-using ZALDETIA.CommonLibrary.BillOfMaterialsEvaluationSubsystem;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.CommonLibrary.Client;
-using ZALDETIA.CommonLibrary.Order;
 using System.Linq;
-using ZALDETIA.CommonLibrary.Misc;
 
 namespace ZALDETIA.CommonLibrary
 {

@@ -1,8 +1,6 @@
 using System;
 using System.Collections.Generic;
-using ZALDETIA.CommonLibrary.Other;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.Services.Paradigm;
 
 namespace ZALDETIA.CommonLibrary
 {
@@ -500,7 +498,7 @@ namespace ZALDETIA.CommonLibrary
 							// The TBD flag is raised only when the mode is not
 							// DisplayPriceAsTbdToCustomers. Once a line sets it, the flag stays
 							// set.
-							if (pricingParams.SpecialOrderBeforePricingSetDisplayTBD != SpecialOrderPricingMode.DisplayPriceAsTbdToCustomers)
+							if (pricingParams.SpecialOrderBeforePricingSetDisplayTBD != SpecialOrderBeforePricingSetDisplayTBD.CustomerDealerManufacturer)
 							{
 								pricingTotals.AnyLinesDisplayTBD |= (li.SpecialOrderUnit && !li.SpecialUnitPricingSet);
 							}

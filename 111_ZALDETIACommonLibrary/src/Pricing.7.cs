@@ -267,8 +267,8 @@ namespace ZALDETIA.CommonLibrary
 
             if (clientTaxCode != null)
             {
-                tax3 = clientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax1);
-                tax4 = clientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax2);
+                tax3 = clientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupOne);
+                tax4 = clientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupTwo);
             }
 
 
@@ -442,7 +442,7 @@ namespace ZALDETIA.CommonLibrary
                 double discountPercentageAsFraction = discountPercentage.Value / 100.0;
 
                 // Replace all previous discounts
-                if (OverrideDealerDiscounts(lineItem, discountPercentageAsFraction, true, modType))
+                if (OverrideDealerDiscounts(lineItem, discountPercentageAsFraction, true, modType, true))
                 {
                     // Update customer price only if override discounts changed anything
                     madeChanges |= UpdateDealerPrice(lineItem, quoteDiscount ?? -1f, canUpdateQuoteDiscount, quoteDiscountIncludesUserEnteredParts, applyDiscountsEvenThoughOverriddenDealerPrice);

@@ -1,5 +1,4 @@
 using System;
-using WeltaRia.SaveXmlNode;
 using System.Xml;
 using System.Globalization;
 

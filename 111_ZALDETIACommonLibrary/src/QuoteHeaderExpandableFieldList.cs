@@ -3,7 +3,6 @@ using System.Text;
 using System.Xml;
 using System.Globalization;
 using WeltaRia.WebCommon;
-using WeltaRia.BusinessLogic.Quote;
 
 namespace ZALDETIA.CommonLibrary
 {

@@ -1,6 +1,5 @@
 using System;
 using System.Xml;
-using WeltaRia.BusinessLogic.Quote;
 
 namespace ZALDETIA.CommonLibrary
 {

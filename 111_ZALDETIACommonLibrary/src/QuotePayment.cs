@@ -8,7 +8,6 @@ using System.Globalization;
 using WeltaRia.WebCommon;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.Security;
-using ZALDETIA.CommonLibrary.BusinessObjects;
 
 namespace ZALDETIA.CommonLibrary
 {
@@ -239,7 +238,7 @@ namespace ZALDETIA.CommonLibrary
             this.CreditCardExpirationDate = string.Empty;
             this.CreditCardVerificationNumber = string.Empty;
             this.CreditCardType = CreditCardTypes.None;
-            this.PaymentStatus = processCashDepositsAsPayments ? TransactionStatuses.Approved : TransactionStatuses.Incomplete;
+            this.PaymentStatus = processCashDepositsAsPayments ? TransactionStatuses.Processed : TransactionStatuses.Incomplete;
             this.VoidStatus = TransactionStatuses.None;
             this.PaymentXMLData = string.Empty;
             this.RefundXMLData = string.Empty;
@@ -985,7 +984,7 @@ namespace ZALDETIA.CommonLibrary
         {
             switch (payment.PaymentStatus)
             {
-                case TransactionStatuses.Approved:
+                case TransactionStatuses.Processed:
                     return true;
                 case TransactionStatuses.Incomplete:
                     if (includeIncomplete) return true;

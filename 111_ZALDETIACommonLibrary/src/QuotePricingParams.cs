@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using ZALDETIA.CommonLibrary.Quotation;
-using WeltaRia.SaveXmlNode;
 
 namespace ZALDETIA.CommonLibrary
 {

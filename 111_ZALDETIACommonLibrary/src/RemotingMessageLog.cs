@@ -5,7 +5,6 @@ using System;
 using System.Xml.Serialization;
 using WeltaRia.WebCommon;
 using CommonLibraryResources;
-using ZALDETIA.LoggerCommonLibrary;
 #endregion
 
 namespace ZALDETIA.CommonLibrary

@@ -133,8 +133,10 @@ namespace ZALDETIA.CommonLibrary
 
                         //Retrive Password via Encrypted Key
                         if (!sqlToAccessDbRelativePath.StartsWith("\\")) sqlToAccessDbRelativePath = "\\" + sqlToAccessDbRelativePath;
-                        sDatabaseEncryptionPassword = LocalDatabaseHelper.GetSQLToAccessPasswordFromDB(sLocalDbPath, sqlToAccessDbRelativePath, sqlToAccessPasswordAccessKey);
-                        dbConn = new SQLiteConnection(LocalDatabaseHelper.BuildSQLiteConnectionString(sFullSqlToAccessPath, sDatabaseEncryptionPassword), true);
+                        // The helper stands in the autoloader library: it reads the password from the local database through its connection.
+                        DataProviderType localDbType = DBFactory.GetDataProviderType(sLocalDbPath);
+                        sDatabaseEncryptionPassword = ZALDETIA.AutoloaderLib.LocalDatabaseHelper.GetSQLToAccessPasswordFromDB((ZALDETIA.AutoloaderLib.DataProviderType)(int)localDbType, DBFactory.GetConnectionString(localDbType, sLocalDbPath, DBFactory.GetPassword(localDbType, sLocalDbPath)), sqlToAccessDbRelativePath, sqlToAccessPasswordAccessKey);
+                        dbConn = new SQLiteConnection(ZALDETIA.AutoloaderLib.LocalDatabaseHelper.BuildSQLiteConnectionString(sFullSqlToAccessPath, sDatabaseEncryptionPassword), true);
                         break;
                 }
 

@@ -6,7 +6,6 @@ using System.IO;
 using System.Text;
 using System.Xml;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.LoggerCommonLibrary;
 using WeltaRia.WebCommon;
 using CommonLibraryResources;
 

@@ -6,7 +6,6 @@ using System.Text;
 using System.Globalization;
 using WeltaRia.WebCommon;
 
-using ZALDETIA.Tracing;
 
 namespace ZALDETIA.CommonLibrary
 {

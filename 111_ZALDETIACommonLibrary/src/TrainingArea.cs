@@ -7,7 +7,6 @@ using System.Text;
 using System.Xml;
 using WeltaRia.WebCommon;
 using System.Globalization;
-using ZALDETIA.CommonLibrary.FENMERODataAccessTransfer;
 
 namespace ZALDETIA.CommonLibrary
 {

@@ -57,5 +57,13 @@ namespace ZALDETIA.CommonLibrary
         protected abstract void LoadBinarySerialization(SerializationReader reader, bool CalledFromParent);
 
         #endregion Protected Abstract Methods
+
+        /// <summary>
+        /// The value of the node's first attribute, whatever its name; empty when it has none.
+        /// </summary>
+        protected string GetFirstAttributeValue(System.Xml.XmlNode node)
+        {
+            return node.Attributes != null && node.Attributes.Count > 0 ? node.Attributes[0].Value : string.Empty;
+        }
     }
 }

@@ -1,7 +1,6 @@
 using System;
 using System.Data.SqlClient;
 using System.Security.Cryptography.X509Certificates;
-using ZALDETIA.Logging;
 using System.Xml;
 
 

@@ -47,8 +47,8 @@ namespace ZALDETIA.CommonLibrary
             {
                 QuoteTaskStatuses status = ((QuoteTask)oTask).Status;
 
-                if (status == QuoteTaskStatuses.Completed ||
-                    status == QuoteTaskStatuses.Waived || status == QuoteTaskStatuses.NotApplicable) return;
+                if (status == QuoteTaskStatuses.Complete ||
+                    status == QuoteTaskStatuses.Dismissed || status == QuoteTaskStatuses.Unreachable) return;
             }
 
             // With no children, the deadline is numDays - 1; otherwise it is the day before the

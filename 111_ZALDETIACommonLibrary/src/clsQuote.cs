@@ -1,7 +1,3 @@
-using ZALDETIA.ABL.wsLaneXpress;
-using ZALDETIA.Framework.DataSecurity;
-using ZALDETIA.LanguageProvider.Language;
-using ZALDETIA.LegacyDataAdapter;
 using Ionic.Zip;
 using System;
 using System.Data.SqlClient;
@@ -9,18 +5,10 @@ using System.IO;
 using System.Text;
 using System.Xml;
 using System.Xml.Serialization;
-using Paradigm.ScriptBuilder.Common;
-using Paradigm.ScriptBuilder.Common.DBProvider;
-using Paradigm.WebServices;
 using System.Xml.Linq;
-using ZALDETIA.DataServices.wsTransactionLog.TransactionLogRetentionService;
-using ZALDETIA.DataServices.wsTransactionLog.UserTransactionLogService;
-using ZALDETIA.DataServices.wsTransactionLog.LogGroupRetentionService;
-using Customization.QuoteCalculation;
 using StringBuilder = System.Text.StringBuilder;
 using System.Linq.Expressions;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.ABL.Customization.RetentionBonus;
 using System.Security.Policy;
 
 namespace ZALDETIA.CommonLibrary
@@ -299,7 +287,7 @@ public class QuotePricingTotals
 			// pricing is not set yet. The flag never goes back to false once set. The first check
 			// skips the remaining tests after a match.
 			if (!hasAnyTBDLines
-			  && specialOrderBeforePricingSetDisplayTBD != SpecialOrderBeforePricingSetDisplayTBD.No
+			  && specialOrderBeforePricingSetDisplayTBD != SpecialOrderBeforePricingSetDisplayTBD.None
 			  && quoteLine.SpecialOrderUnit && !quoteLine.SpecialUnitPricingSet)
 			{
 				hasAnyTBDLines = true;

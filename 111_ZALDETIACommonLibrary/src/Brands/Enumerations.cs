@@ -5,6 +5,7 @@ namespace ZALDETIA.CommonLibrary.Brands
     /// </summary>
     public enum BrandStatus
     {
+        Any = -1,
         Unknown = 0,
         Active = 1,
         Inactive = 2,

@@ -15,6 +15,7 @@ namespace ZALDETIA.CommonLibrary.DealerVendor
         /// FENMERO is 0, so the default vendor type is FENMERO.
         /// </summary>
         FENMERO = 0,
-        Other = 1
+        Other = 1,
+        Remote = 2
     }
 }

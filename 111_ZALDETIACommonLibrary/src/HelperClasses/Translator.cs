@@ -10,7 +10,6 @@ using System.Text;
 using System.Windows.Forms;
 
 using ZALDETIA.CommonLibrary.ConfiguratorAndEditor;
-using ZALDETIA.CommonLibrary.ExceptionHandling;
 
 namespace ZALDETIA.CommonLibrary.HelperClasses
 {

@@ -30,7 +30,7 @@ namespace ZALDETIA.CommonLibrary.Invoicing
         string GetSerialization();
         void LoadSerialization(string sSerializedData);
 
-        void AddWorkOrder(InvoicedWO order);
+        void AddWorkOrder(WorkOrderInfoForInvoicing order);
 
         /// <summary>
         /// Takes a connection string, so it should run before data is loaded.
@@ -42,7 +42,7 @@ namespace ZALDETIA.CommonLibrary.Invoicing
         DateTime ShipDate {get;set;}
         bool IsCredit {get;set;}
         int CurrentInvoiceNumber { get; set;}
-        InvoicedWOList WorkOrders {get;set;}
+        WorkOrderInfoCollection WorkOrders {get;set;}
         AccountingPackages AccountingPackage {get;set;}
 
     }

@@ -3,13 +3,9 @@ using System.Collections.Generic;
 using System.Xml;
 
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.CommonLibrary.CustomFields;
-using ZALDETIA.CommonLibrary.SecurityPermissions;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.MiscUtilitiesLibrary.DataStorage;
 using System.Text;
 using System.Linq;
-using ZALDETIA.CommonLibrary.CostCalculation;
 using System.Collections;
 
 namespace ZALDETIA.CommonLibrary.Invoicing

@@ -6,7 +6,6 @@ using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.NameValue;
 using WeltaRia.WebCommon;
 using System.Globalization;
-using WeltaRia.CommonLibrary;
 
 namespace ZALDETIA.CommonLibrary.Preferences
 {

@@ -680,7 +680,7 @@ namespace ZALDETIA.CommonLibrary.Purchasing
 
                     foreach (PurchasedPartsGroup ppg in applicableParts)
                     {
-                        if (Threshold.Level == ReceivingThresholdLevels.Item)
+                        if (Threshold.Level == ReceivingThresholdLevels.PurchasedPartsGroup)
                         {
                             // Lines with a zero quantity are skipped so the percentage never
                             // divides by zero.

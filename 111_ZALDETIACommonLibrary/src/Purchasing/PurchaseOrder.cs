@@ -839,7 +839,7 @@ namespace ZALDETIA.CommonLibrary.Purchasing
                 // For the Cost type, Cost is a rate multiplied by the chosen total. Example: a
                 // Weight rate of 0.5 over a total of 120 gives 60. For any other cost type, Cost
                 // is taken as a flat amount.
-                if ((int)landedCost.CostType == (int)LandedCostType.Cost)
+                if ((int)landedCost.CostType == (int)LandedCostCostType.Auto)
                 {
                     // A rate type not listed here leaves the result at zero.
                     switch ((int)landedCost.RateType)
@@ -1171,7 +1171,7 @@ namespace ZALDETIA.CommonLibrary.Purchasing
             {
                 // For the Cost type, Amount is a rate multiplied by the collected total. Otherwise
                 // Amount is a flat sum. Either way the result is zero if no group qualified.
-                if ((int)Discount.DiscountType == (int)VendorDiscountType.Cost)
+                if ((int)Discount.DiscountType == (int)VendorDiscountType.Auto)
                 {
                     // Rate type None gives the flat Amount. The other cases must match the cases
                     // summed above, or the total would stay zero.

@@ -4,7 +4,6 @@ using System.Text;
 using System.Xml;
 using System.IO;
 using System.Data.SQLite;
-using dblib;
 using WeltaRia.WebCommon;
 
 namespace ZALDETIA.CommonLibrary.Quotation

@@ -12,6 +12,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		ServiceOrder,
 		Remake,
 		TemplateOption,
-		Archived   // Deprecated value; no quote should have this option
+		Archived,   // Deprecated value; no quote should have this option
+		Print,
+		Revision
 	}
 }

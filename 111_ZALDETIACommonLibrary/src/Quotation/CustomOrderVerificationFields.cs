@@ -3,7 +3,6 @@ using System.IO;
 using System.Xml;
 using System.Data.SqlClient;
 using WeltaRia.WebCommon;
-using ZALDETIA.CommonLibrary.Localization;
 using System.Text;
 using System.Globalization;
 using System.Xml.XPath;

@@ -1,7 +1,7 @@
 namespace ZALDETIA.CommonLibrary.Quotation
 {
     /// <summary>
-    /// Whether setup charges come from the system, are entered by hand, or both.
+    /// Whether setup charges come from the system, are entered by hand, or both. Stored as integers in both XML and binary data, so the numeric values must not change.
     /// </summary>
     public enum CustomSetupChargeType
     {

@@ -5,7 +5,6 @@ using System.Text;
 using System.Data.SqlClient;
 using System.IO;
 using WeltaRia.WebCommon;
-using ZALDETIA.WebServices;
 
 namespace ZALDETIA.CommonLibrary.Quotation
 {

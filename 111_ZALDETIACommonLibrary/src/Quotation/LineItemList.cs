@@ -3,7 +3,6 @@ using System.Text;
 using System.Collections;
 using System.Collections.Generic;
 using System.Xml;
-using ZALDETIA.Language;
 
 
 namespace ZALDETIA.CommonLibrary.Quotation
@@ -237,7 +236,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		{
 			foreach( clsLineItem oLI in oLIList )
 			{
-				if( oLI.ConfiguratorType == Quoting.ConfiguratorTypes.ValueAdd )
+				if( oLI.ConfiguratorType == ConfiguratorTypes.ValueAdd )
 				{
 					LineItemUnitDrawingComparison LIUDC2 = null;
 					if( LIUDC != null )
@@ -258,7 +257,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 			bool ContainsValueAdd = false;
 			foreach( clsLineItem oLI in oLIList )
 			{
-				if( oLI.ConfiguratorType == Quoting.ConfiguratorTypes.ValueAdd )
+				if( oLI.ConfiguratorType == ConfiguratorTypes.ValueAdd )
 				{
 					ContainsValueAdd = true;
 					break;
@@ -399,7 +398,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		bool bVisibleByTwoStepUsers;
 		string sDescription;
 
-		public DealerXMLExportAttribute( bool IsExportable, bool NeedsSpecialHandling, bool VisibleByTwoStepUsers, string Description )
+		public DealerXMLExportAttribute( bool IsExportable, bool NeedsSpecialHandling = false, bool VisibleByTwoStepUsers = false, string Description = "" )
 		{
 			bIsExportable = IsExportable;
 			bNeedsSpecialHandling = NeedsSpecialHandling;

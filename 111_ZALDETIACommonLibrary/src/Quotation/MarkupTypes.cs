@@ -7,6 +7,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	{
 		Markup,
 		Discount,
-		Neither
+		Neither,
+		// Other names the pricing code gives the price-raising direction
+		Dealer = Markup,
+		NonCataloged = Markup,
+		MarkupTypePercentage = Markup
 	}
 }

@@ -17,6 +17,12 @@ namespace ZALDETIA.CommonLibrary.Quotation
         ContactName,
         PONumber,
         CreationDate,
-        LastModified
+        LastModified,
+        QuoteErrorType,
+        QuoteFlagType,
+        QuoteName,
+        QuoteNumber,
+        LatestRequestedDeliveryDate,
+        CustomerRequestedQuoteDate
 	}
 }

@@ -6,12 +6,11 @@ using System.Globalization;
 using System.Collections;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibraryComponents;
 using WeltaRia.WebCommon;
 
 namespace ZALDETIA.CommonLibrary.Quotation
 {
-	public partial class clsQuotation : ZALDETIA.CommonLibrary.ZALDETIA_SysSerialization.WELLERIABinarySerialization
+	public partial class clsQuotation : WELLERIABinarySerialization
 	{
 		/// <summary>
 		/// Fills this quote from its serialized XML. Each element child of the root is matched by
@@ -63,7 +62,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 
             // Default for documents without a "HashCodeTypeVersion" element. That element, read in
             // the loop, overrides it.
-            HashCodeTypeVersion = QuoteHashCodeTypeVersion.Version1;
+            HashCodeTypeVersion = QuoteHashCodeTypeVersion.Legacy;
 
 			//we only want to create this collection the first time around, not if we load this quote based on another quote.
 			if (this.alAllLineItemMasters == null)
@@ -1330,10 +1329,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
 							// method never reads or sets m_RoundPricesBeforeStoring or
 							// m_iPercentRoundingPrecision, so they come from the object's prior
 							// state.
-							m_oDepositInformation = new PaymentInformation(oNode.OuterXml, this.m_RoundPricesBeforeStoring, this.m_iPercentRoundingPrecision);
+							m_oDepositInformation = new PaymentInformation(oNode.OuterXml, m_RoundPricesBeforeStoring, m_iPercentRoundingPrecision);
 							break;
 						case "PaymentInformation":
-							m_oPaymentInformation = new PaymentInformation(oNode.OuterXml, this.m_RoundPricesBeforeStoring, this.m_iPercentRoundingPrecision);
+							m_oPaymentInformation = new PaymentInformation(oNode.OuterXml, m_RoundPricesBeforeStoring, m_iPercentRoundingPrecision);
 							break;
 						case "alllineitemmasters":
 							foreach (XmlNode lineItemMasterNode in oNode.ChildNodes)

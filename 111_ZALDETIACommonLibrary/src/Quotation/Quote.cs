@@ -1,9 +1,6 @@
 namespace ZALDETIA.CommonLibrary.Quotation
 {
     using ZALDETIA.CommonLibrary.ABTesting;
-    using ZALDETIA.CommonLibrary.Configuration;
-    using ZALDETIA.CommonLibrary.Dynamics;
-    using WeltaRia.CommonLibrary;
     using WeltaRia.WebCommon;
     using System;
     using System.Collections;
@@ -221,19 +218,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
             return BrandsToLIMs;
         }
 
-        private static bool m_RoundPricesBeforeStoring = false;
-        private static int m_iPercentRoundingPrecision = -1;
-        private static int m_iGrossMarginRoundingPrecision = 2;
-
-        private static int m_iLineNumberSeed = 100;
-        private static int m_iLineNumberStart = 100;
-        private static bool m_bDisableLineRenumberingForSpecialOrder = false;
-        private static bool m_bRetainOriginalShipDateOnAlternate = true;
-        private static bool m_bAllowManualLineRenumbering = false;
-        private static bool m_bUniqueMinorLineNumber = false;
-        private static bool m_bEnablePOFunctionality = false;
-        private static int m_iDefaultQuoteEffectiveDate = 0;
-
         public delegate void OnQuoteSetDirtyHandler(bool heavy, clsQuotation quote);
 
         public ABTestCodeCollection TestCodes
@@ -274,7 +258,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Any quote that the sales user may have touched, submitted means that they consider it submitted.
         public bool ConsiderSubmittedForTouchQuote()
         {
-            return (this.Status != QuoteStatus.Draft || this.WorkflowQueueQuoteStatus != 0);
+            return (this.Status != QuoteStatus.None || this.WorkflowQueueQuoteStatus != 0);
         }
 
         /// <summary>
@@ -355,7 +339,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
             {
                 foreach (clsLineItem line in lim.LineItems)
                 {
-                    if (line.productionStatus == ProductionStatus.NotStarted)
+                    if (line.productionStatus == ProductionStatus.None)
                     {
                         if (line.ConfiguratorType == ConfiguratorTypes.None ||
                             line.ConfiguratorType == ConfiguratorTypes.CustomLineItem || line.ConfiguratorType == ConfiguratorTypes.Part ||

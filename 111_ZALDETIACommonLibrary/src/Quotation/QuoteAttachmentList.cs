@@ -7,7 +7,6 @@ using System.Drawing;
 using System.Drawing.Imaging;
 using WeltaRia.WebCommon;
 using System.Xml;
-using dblib;
 
 namespace ZALDETIA.CommonLibrary.Quotation
 {

@@ -1,6 +1,5 @@
 using System;
 using System.Xml;
-using ZALDETIA.WebServices;
 using WeltaRia.WebCommon;
 using System.Globalization;
 

@@ -40,6 +40,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
         PendingMultiSiteSync,
         PendingDealerIntegration,
         ReadOnly,
-        Rejected
+        Rejected,
+        // The statuses of a dealer vendor quote.
+        NotSent,
+        Sent,
+        InvoicepartialProcessed
 	}
 }

@@ -1,5 +1,4 @@
 using System;
-using ZALDETIA.CommonLibrary.SystemSupport;
 
 namespace ZALDETIA.CommonLibrary.Quotation
 {

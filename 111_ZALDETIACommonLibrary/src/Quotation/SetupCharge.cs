@@ -8,7 +8,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
     /// <summary>
     /// A setup charge on a quotation, with its pricing, tax and invoicing fields.
     /// </summary>
-    public class SetupCharge : WeltaRia.WebCommon.WELLERIABinarySerialization, IPriceFields
+    public class SetupCharge : WELLERIABinarySerialization, IPriceFields
     {
         /// <summary>
         /// This version needs to be incremented each time a change is made in the binary serialization
@@ -778,12 +778,12 @@ namespace ZALDETIA.CommonLibrary.Quotation
 				// not used with setup charges
 			}
 		}
-		public ZALDETIA.CommonLibrary.Quotation.ConfiguratorTypes ConfiguratorType
+		public ConfiguratorTypes ConfiguratorType
 		{
 			get
 			{
 				// setup charges never have a configurator type
-				return ZALDETIA.CommonLibrary.Quotation.ConfiguratorTypes.NoConfigurator;
+				return ConfiguratorTypes.NoConfigurator;
 			}
 			set
 			{
@@ -1824,11 +1824,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
                 // get customer tax info...
                 List<KeyValuePair<TaxFieldTypes, Double>> oTaxFields = new List<KeyValuePair<TaxFieldTypes, double>>();
 
-                double dTax1Addback = oTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax1) / 100.0;
+                double dTax1Addback = oTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupOne) / 100.0;
                 if (clsQuotation.PercentRoundingPrecision != -1)
                     dTax1Addback = System.Math.Round(dTax1Addback, clsQuotation.PercentRoundingPrecision, MidpointRounding.AwayFromZero);
 
-                double dTax2Addback = oTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax2) / 100.0;
+                double dTax2Addback = oTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupTwo) / 100.0;
                 if (clsQuotation.PercentRoundingPrecision != -1)
                     dTax2Addback = System.Math.Round(dTax2Addback, clsQuotation.PercentRoundingPrecision, MidpointRounding.AwayFromZero);
 
@@ -1888,13 +1888,4 @@ namespace ZALDETIA.CommonLibrary.Quotation
         }
         #endregion
     }   // class SetupCharge
-
-    /// <summary>
-    /// Stored as integers in both XML and binary data, so the numeric values must not change.
-    /// </summary>
-    public enum CustomSetupChargeType
-    {
-        System = 0,
-        Manual = 1
-    }
 }

@@ -82,7 +82,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         /// </summary>
         public bool HasData()
         {
-            if (QuoteType != TabletQuoteType.None)
+            if (QuoteType != TabletQuoteType.NonTablet)
                 return true;
 
             if (this.CouponCodes.HasData())
@@ -1193,7 +1193,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
                 {
                     // None is skipped because ANDing with it is always zero. Any flag sharing a
                     // bit with ProductCategories is listed.
-                    if ((flag != WBCProductCategoryFlags.None) && ((this.ProductCategories & flag) != WBCProductCategoryFlags.None))
+                    if ((flag != WBCProductCategoryFlags.NotSpecified) && ((this.ProductCategories & flag) != WBCProductCategoryFlags.NotSpecified))
                     {
                         if (!string.IsNullOrEmpty(val))
                             val += ";";

@@ -6,7 +6,6 @@ using System.Globalization;
 using System.Data.SqlClient;
 using System.Collections;
 using System.Collections.Generic;
-using ZALDETIA.CommonLibrary.CollectionBase;
 using WeltaRia.WebCommon;
 
 namespace ZALDETIA.CommonLibrary.Quotation
@@ -880,7 +879,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         /// <summary>
         /// Current Child Quote Status 
         /// </summary>
-        public ZALDETIA.CommonLibrary.QuotesService.QuoteStatus Status { get; set; }
+        public QuoteStatus Status { get; set; }
 
         /// <summary>
         /// Total Sum of all the Discounts Added.

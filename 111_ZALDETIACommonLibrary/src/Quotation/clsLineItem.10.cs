@@ -9,8 +9,6 @@ using System.Xml.Serialization;
 
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.StockUnits;
-using ZALDETIA.CommonLibrary.Transaction;
-using ZALDETIA.CommonLibrary.Projects.LineLevels;
 
 namespace ZALDETIA.CommonLibrary.Quotation
 {
@@ -70,8 +68,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
             // below overwrite them when they are present. They are set before the loop for exactly
             // that reason; moving them after the loop would discard the saved values.
             this.bMarginPreferencesSet = true;
-            base.ClientSKUID = 0;
-            base.ClientSKUVersion = 0;
+            this.ClientSKUID = 0;
+            this.ClientSKUVersion = 0;
             this.PricingComplete = true;
             // Twelve slots, one each for field1 through field12. A slot whose element is missing
             // stays as an empty string, so ExtraFields always ends up with exactly twelve entries
@@ -1421,7 +1419,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
                                 XmlNode xmlNode8 = xmlNode.Attributes.GetNamedItem("Value");
                                 if (xmlNode8 != null)
                                 {
-                                    base.ClientSKUID = Convert.ToInt32(xmlNode8.Value);
+                                    this.ClientSKUID = Convert.ToInt32(xmlNode8.Value);
                                 }
                                 continue;
                             }
@@ -1430,7 +1428,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
                                 XmlNode xmlNode9 = xmlNode.Attributes.GetNamedItem("Value");
                                 if (xmlNode9 != null)
                                 {
-                                    base.ClientSKUVersion = Convert.ToInt32(xmlNode9.Value);
+                                    this.ClientSKUVersion = Convert.ToInt32(xmlNode9.Value);
                                 }
                                 continue;
                             }

@@ -3,12 +3,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using System.Xml;
-using ZALDETIA.CommonLibrary.CustomXMLLib;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.Annotation;
-using ZALDETIA.CommonLibrary.BaseSerialization;
-using ZALDETIA.CommonLibrary.BaseClasses;
-using ZALDETIA.CommonLibrary.Factories;
 using ZALDETIA.CommonLibrary.Inventory;
 using ZALDETIA;
 namespace ZALDETIA.CommonLibrary.Quotation
@@ -744,14 +739,14 @@ namespace ZALDETIA.CommonLibrary.Quotation
                 return true;
             }
 
-            // NotProcessable and ScheduleByRoutingOpenAndClose are treated as the untouched
+            // The None work status and scheduling type are treated as the untouched
             // defaults. Any other value counts as special-order data.
-            if (this.SpecialOrderWorkStatus != WorkProcessingStatus.NotProcessable)
+            if (this.SpecialOrderWorkStatus != SpecialOrderWorkStatuses.None)
             {
                 return true;
             }
 
-            if (this.SpecialOrderSchedulingType != SchedulingType.ScheduleByRoutingOpenAndClose)
+            if (this.SpecialOrderSchedulingType != SpecialOrderSchedulingTypes.None)
             {
                 return true;
             }
@@ -1264,7 +1259,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         /// Gets the configurator type of ITEM
         /// </summary>
         [DealerXMLExport(true, false, true, "Configurator Type")]
-        public ZALDETIA.CommonLibrary.Quotation.ConfiguratorTypes ConfiguratorType
+        public ConfiguratorTypes ConfiguratorType
         {
             set
             {

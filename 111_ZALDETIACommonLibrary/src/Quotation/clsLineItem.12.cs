@@ -2,14 +2,11 @@ using System;
 using System.Collections;
 using System.Data.SqlClient;
 using System.Collections.Generic;
-using System.Data.SqlServerCe;
 using System.Linq;
-using Data.Common;
-using RepositoryPattern;
 
 namespace ZALDETIA.CommonLibrary.Quotation
 {
-	public partial class clsLineItem : ZALDETIA.Base.Data.WELLERIABinarySerialization, IPriceFields, ILeadTimeObject
+	public partial class clsLineItem : WELLERIABinarySerialization, IPriceFields, ILeadTimeObject
 	{
         /// <summary>
         /// Orders line items by LineItemID only; null items are not handled, so a null in the list

@@ -8,8 +8,6 @@ using System.Security;
 using System.Security.Cryptography;
 using ZALDETIA.CommonLibrary.NameValue;
 using System.Xml.Serialization;
-using ZALDETIA.CommonLibrary.Compression;
-using ParadigmSqlRetry;
 
 namespace ZALDETIA.CommonLibrary.Quotation
 {

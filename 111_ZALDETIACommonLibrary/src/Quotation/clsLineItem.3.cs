@@ -9,10 +9,7 @@ using System.IO;
 using System.Linq;
 using System.Xml.Serialization;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.WELLERIAGlobalNamespace;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.ParadigmModule;
-using ZALDETIA.CommonLibrary.ParadigmModule.Integration;
 using Ionic.Zip;
 #endregion
 
@@ -1247,7 +1244,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
             // A line is still incomplete only when all of these hold: it is configured by
             // Paradigm, not PK-generated, has no calculated lead time, and is neither deleted nor
             // canceled. Any other line counts as complete.
-            if ((ConfiguratorType == ConfiguratorType.Paradigm) && (IsPKGenerated == false) &&
+            if ((ConfiguratorType == ConfiguratorTypes.Paradigm) && (IsPKGenerated == false) &&
                 (LeadTime == LeadTimeStatic.LEAD_TIME_NOT_CALCULATED) && (Deleted == false) && (Canceled != CanceledStatus.True))
 
             {
@@ -1257,7 +1254,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
             // Only direct children are checked here, not grandchildren.
             foreach (clsLineItem lineItem in LineItems)
             {
-                if ((lineItem.ConfiguratorType == ConfiguratorType.Paradigm) && (lineItem.IsPKGenerated == false) &&
+                if ((lineItem.ConfiguratorType == ConfiguratorTypes.Paradigm) && (lineItem.IsPKGenerated == false) &&
                     (lineItem.LeadTime == LeadTimeStatic.LEAD_TIME_NOT_CALCULATED) && (lineItem.Deleted == false) && (lineItem.Canceled != CanceledStatus.True))
                 {
                     return false;

@@ -2,7 +2,6 @@ using System;
 using System.Data.SqlClient;
 using System.Runtime.InteropServices;
 
-using ZALDETIA.CommonLibrary.Util;
 
 
 namespace ZALDETIA.CommonLibrary.Quotation

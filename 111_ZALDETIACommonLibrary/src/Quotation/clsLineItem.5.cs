@@ -1,10 +1,5 @@
 using System;
 using System.Collections.Generic;
-using ZALDETIA.SolutionsStandards.CommonLibrary;
-using ZALDETIA.CommonLibrary.POManagedAccesories;
-using ZALDETIA.SolutionsStandards.Qualification;
-using ZALDETIA.SolutionsStandards.SchedulingCalendars;
-using ZALDETIA.CommonLibrary.Calculations;
 using StockUnitDescription = ZALDETIA.CommonLibrary.StockUnits.StockUnitDescription;
 
 namespace ZALDETIA.CommonLibrary.Quotation

@@ -5,10 +5,7 @@ using System.Drawing;
 using System.Linq;
 using System.Xml.Serialization;
 using System.Xml.XPath;
-using ZALDETIA.CommonLibrary.XSD;
-using WeltaRia.MetaData.Framework.MetaData.Interfaces;
 using WeltaRia.WebCommon;
-using WeltaRia.WebCommon.CommonFENMEROLogging;
 
 #endregion
 

@@ -1,10 +1,3 @@
-using ZALDETIA.CommonLibrary.Common;
-using ZALDETIA.CommonLibrary.Configurator;
-using ZALDETIA.CommonLibrary.DAL;
-using ZALDETIA.CommonLibrary.ExceptionLogging;
-using ZALDETIA.CommonLibrary.ProductCatalog;
-using ZALDETIA.CommonLibrary.ProductDataManagement;
-using ZALDETIA.CommonLibrary.Service;
 using WeltaRia.WebCommon;
 using System.Runtime.Caching;
 using System.Data.SqlClient;

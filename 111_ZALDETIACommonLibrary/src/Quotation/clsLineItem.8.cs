@@ -1,12 +1,10 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
-using ZALDETIA.ZipLibrary;
 using System.Xml;
 using System.Xml.Schema;
 using System.Xml.Xsl;
 using System.IO;
-using ZALDETIA.WebServicesWrapper;
 using ZALDETIA.CommonLibrary;
 using System.Drawing;
 using System.Drawing.Printing;
@@ -14,15 +12,12 @@ using System.Runtime.Serialization.Formatters.Binary;
 using System.Data.SQLite;
 using ZALDETIA.CommonLibrary.NameValue;
 using System.Globalization;
-using ZALDETIA.CommonLibrary.OpenOffice;
 using System.Linq;
 using System.Runtime.Caching;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.Security;
-using ZALDETIA.Shared.Pricing;
 using System.Collections.Concurrent;
 using System.Data.Common;
-using ZALDETIA.Shared;
 
 namespace ZALDETIA.CommonLibrary.Quotation
 {

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Data.SqlClient;
 using ZALDETIA.CommonLibrary.StockUnits;
 using WeltaRia.WebCommon;
-using ZALDETIA.ParadigmSql;
 
 
 namespace ZALDETIA.CommonLibrary.Quotation

@@ -8,12 +8,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Security.Cryptography;
 using ZALDETIA.CommonLibrary.Inventory;
-using ZALDETIA.CommonLibrary.Managers;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.Services.Characteristics;
-using ZALDETIA.CommonLibrary.Services.PKNXServices.Login;
-using static ZALDETIA.CommonLibrary.modGlobal;
-using ZALDETIA.CommonLibrary.Services.Setup;
 
 namespace ZALDETIA.CommonLibrary.Quotation
 {

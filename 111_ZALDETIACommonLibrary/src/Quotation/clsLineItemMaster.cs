@@ -12,11 +12,7 @@ using System.Drawing.Imaging;
 using System.Runtime.Caching;
 using ZALDETIA.CommonLibrary.Hashing;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.POSelfService;
-using ZALDETIA.CommonLibrary.Quotation.Promotions;
 using ZALDETIA.CommonLibrary.StockUnits;
-using ZALDETIA.CommonLibrary.Util;
-using ZALDETIA.CommonLibrary.SpecialOrders;
 using WeltaRia;
 using WeltaRia.WebCommon;
 using WeltaRia.WebCommon.Encryption;
@@ -1531,8 +1527,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 
 			// Both hashes use the same hash type and version as the final hash, so a version
 			// change alters all three together.
-			sHashCodeLineItemNumbers = Hash.CalculateQuoteHashAsText(sbLineNumbers.ToString(), QuoteHashCodeType.LineItemMaster, HashCodeTypeVersion);
-			sHashCodeNoLineNumbers = Hash.CalculateQuoteHashAsText(xmlDocument.OuterXml, QuoteHashCodeType.LineItemMaster, HashCodeTypeVersion);
+			sHashCodeLineItemNumbers = Hash.CalculateQuoteHashAsText(sbLineNumbers.ToString(), QuoteHashCodeType.LineItemMasterHashes, HashCodeTypeVersion);
+			sHashCodeNoLineNumbers = Hash.CalculateQuoteHashAsText(xmlDocument.OuterXml, QuoteHashCodeType.LineItemMasterHashes, HashCodeTypeVersion);
 
 			// put the line numbers back
 			foreach (GenerateHashCodeRemovedAttribute removedAttribute in removedAttributes)
@@ -1543,7 +1539,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 			// so the full hash also depends on them.
 			rootNode.SelectSingleNode("hashcodenolineitemnumbers").InnerText = sHashCodeNoLineNumbers;
 			rootNode.SelectSingleNode("hashcodelineitemnumbers").InnerText = sHashCodeLineItemNumbers;
-			sHashCode = Hash.CalculateQuoteHashAsText(xmlDocument.OuterXml, QuoteHashCodeType.LineItemMaster, HashCodeTypeVersion);
+			sHashCode = Hash.CalculateQuoteHashAsText(xmlDocument.OuterXml, QuoteHashCodeType.LineItemMasterHashes, HashCodeTypeVersion);
 		}
 
 		public bool HasOverRiddenPrice(bool SkipLinesWithLockedPrice)
@@ -3091,7 +3087,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
             bool buildableByTouchQuote = true;
             if (!this.HasAssessmentWithoutConfiguration())
             {
-                if (this.StopType == StopTypeEnum.NoStop || this.StopType == StopTypeEnum.SoftStop)
+                if (this.StopType == StopTypeEnum.None || this.StopType == StopTypeEnum.SoftStop)
                 {
                     if (!this.HasHardStopLimitations())
                     {

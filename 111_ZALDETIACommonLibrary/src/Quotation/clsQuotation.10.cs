@@ -289,7 +289,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 				{ 
 				// Amounts round to 2 places, away from zero, only when prices are rounded before
 				// storing. For example, 3.005 becomes 3.01, subject to float precision.
-				if( this.m_RoundPricesBeforeStoring )
+				if( m_RoundPricesBeforeStoring )
 					{
 					this.fTwoStepMarginAmtPreference = (float)Math.Round( (double) value, 2, MidpointRounding.AwayFromZero ); 
 					}
@@ -313,7 +313,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 				{ 
 				// A precision of -1 keeps the percentage as given. Otherwise it rounds to that
 				// many places, away from zero.
-				if( this.m_iPercentRoundingPrecision != -1 )
+				if( m_iPercentRoundingPrecision != -1 )
 					{
 					this.fTwoStepMarginPctPreference = (float)Math.Round( (double) value,  m_iPercentRoundingPrecision, MidpointRounding.AwayFromZero ); 
 					}
@@ -826,9 +826,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 				{
 				// Restock and cash-discount percentages use the quote's percent precision, where
 				// -1 means no rounding.
-				if( this.PercentRoundingPrecision != -1 )
+				if( PercentRoundingPrecision != -1 )
 					{
-					this.m_dRestockPct = Math.Round( value, this.PercentRoundingPrecision, MidpointRounding.AwayFromZero ); 
+					this.m_dRestockPct = Math.Round( value, PercentRoundingPrecision, MidpointRounding.AwayFromZero ); 
 					}
 				else
 					{
@@ -848,9 +848,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 				} 
 			set
 				{ 
-				if( this.PercentRoundingPrecision != -1 )
+				if( PercentRoundingPrecision != -1 )
 					{
-					this.m_dCreditCashDiscountPct = Math.Round( value, this.PercentRoundingPrecision, MidpointRounding.AwayFromZero );
+					this.m_dCreditCashDiscountPct = Math.Round( value, PercentRoundingPrecision, MidpointRounding.AwayFromZero );
 					}
 				else
 					{
@@ -1316,7 +1316,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 									// Amounts round to 2 places, away from zero, only when
 									// RoundPricesBeforeStoring is set. For example, 10.125 becomes
 									// 10.13.
-									if ( this.m_RoundPricesBeforeStoring != true	)
+									if ( m_RoundPricesBeforeStoring != true	)
 										{ 
 										fMarginAmtPreference = fTemp;
 										}
@@ -1331,7 +1331,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 									// A precision of -1 means percentages are kept unrounded. Any
 									// other value is the number of decimal places, so with
 									// precision 1, 7.25 becomes 7.3.
-									if ( this.m_iPercentRoundingPrecision != -1 )
+									if ( m_iPercentRoundingPrecision != -1 )
 										{ 
 										fMarginPctPreference = (float)Math.Round(fTemp,  m_iPercentRoundingPrecision, MidpointRounding.AwayFromZero);
 										}
@@ -1343,7 +1343,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
                                 #region CPCMarginAmtPreference - Preference
                                 case "cpcmarginamt":
                                     fTemp = float.Parse(prefXNode.InnerText, provider);
-                                    if (this.m_RoundPricesBeforeStoring != true)
+                                    if (m_RoundPricesBeforeStoring != true)
                                         {
                                         fCPCMarginAmtPreference = fTemp;
                                         }
@@ -1357,7 +1357,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
                                 #region CPCMarginPctPreference - Preference
                                 case "cpcmarginpct":
                                     fTemp = float.Parse(prefXNode.InnerText, provider);
-                                    if (this.m_iPercentRoundingPrecision != -1)
+                                    if (m_iPercentRoundingPrecision != -1)
                                         {
                                         fCPCMarginPctPreference = (float)Math.Round(fTemp, m_iPercentRoundingPrecision, MidpointRounding.AwayFromZero);
                                         }
@@ -1370,7 +1370,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 
 								case "tax1":
 									dTemp = double.Parse(prefXNode.InnerText, provider);
-									if ( this.m_iPercentRoundingPrecision != -1 )
+									if ( m_iPercentRoundingPrecision != -1 )
 										{ 
 										dTax1Preference = Math.Round( dTemp, m_iPercentRoundingPrecision, MidpointRounding.AwayFromZero ); 
 										}
@@ -1382,9 +1382,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 
 								case "tax2":
 									dTemp = double.Parse(prefXNode.InnerText, provider);
-									if ( this.m_iPercentRoundingPrecision != -1 )
+									if ( m_iPercentRoundingPrecision != -1 )
 										{ 
-										dTax2Preference = Math.Round( dTemp,  this.m_iPercentRoundingPrecision, MidpointRounding.AwayFromZero ); 
+										dTax2Preference = Math.Round( dTemp,  m_iPercentRoundingPrecision, MidpointRounding.AwayFromZero ); 
 										}
 									else
 										{
@@ -1394,7 +1394,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 
 								case "freightpct":
 									fTemp = float.Parse(prefXNode.InnerText, provider);
-									if ( this.m_iPercentRoundingPrecision != -1 )
+									if ( m_iPercentRoundingPrecision != -1 )
 										{
 										fFreightPctPreference = (float)Math.Round( fTemp, m_iPercentRoundingPrecision, MidpointRounding.AwayFromZero );
 										}
@@ -1406,7 +1406,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 								
 								case "freightamt":
 									fTemp = float.Parse(prefXNode.InnerText, provider);
-									if ( this.m_RoundPricesBeforeStoring )
+									if ( m_RoundPricesBeforeStoring )
 										{
 										fFreightAmtPreference = (float)Math.Round( fTemp, 2, MidpointRounding.AwayFromZero );
 										}
@@ -1418,7 +1418,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 								
 								case "laboramt":
 									fTemp = float.Parse(prefXNode.InnerText, provider);
-									if ( this.m_RoundPricesBeforeStoring )
+									if ( m_RoundPricesBeforeStoring )
 										{
 										fLaborAmtPreference = (float)Math.Round( fTemp, 2, MidpointRounding.AwayFromZero );
 										}
@@ -1430,7 +1430,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 
 								case "laborpct":
 									fTemp = float.Parse(prefXNode.InnerText, provider);
-									if ( this.m_iPercentRoundingPrecision != -1 )
+									if ( m_iPercentRoundingPrecision != -1 )
 										{
 										fLaborPctPreference = (float)Math.Round( fTemp, m_iPercentRoundingPrecision, MidpointRounding.AwayFromZero );
 										}
@@ -1457,7 +1457,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 									// Rounding here happens before the property setter, which
 									// rounds again with the same precision. That makes the second
 									// round a no-op for these values.
-									if ( this.m_iPercentRoundingPrecision != -1 )
+									if ( m_iPercentRoundingPrecision != -1 )
 										{ 
 										this.TwoStepMarginPctPreference = (float)Math.Round( fTemp,  m_iPercentRoundingPrecision, MidpointRounding.AwayFromZero );
 										}
@@ -1472,7 +1472,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 									// The TwoStepMarginAmtPreference setter applies this same
 									// 2-place rounding, so the value is rounded twice with
 									// identical results.
-									if( this.m_RoundPricesBeforeStoring )
+									if( m_RoundPricesBeforeStoring )
 										{
 										this.TwoStepMarginAmtPreference = (float)Math.Round( fTemp, 2, MidpointRounding.AwayFromZero );
 										}

@@ -3,11 +3,7 @@ using ZALDETIA.CommonLibrary;
 using System.Collections.Generic;
 using System.Collections;
 using System.Xml.Linq;
-using ZALDETIA.CommonLibrary.Quotation.DynamicProgramPricing;
-using ZALDETIA.CommonLibrary.Quotation.PricingEngine;
-using ZALDETIA.CommonLibrary.QuotePayments;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.PATS.QuoteTray;
 using System.Data.SqlClient;
 using System.Reflection;
 using System.Xml;
@@ -534,14 +530,14 @@ namespace ZALDETIA.CommonLibrary.Quotation
 			int iNumber = newStartNumber;
 			int iMinorNumber = 1;
 
-			if (this.AllowManualLineRenumbering)
+			if (AllowManualLineRenumbering)
 			{
 				this.LineItemMasters.Sort();
 			}
 
 			foreach(clsLineItemMaster oLIM in this)
 			{
-				if ((this.AllowManualLineRenumbering == false || forceRenumber == true) && oLIM.HiddenLine == false)
+				if ((AllowManualLineRenumbering == false || forceRenumber == true) && oLIM.HiddenLine == false)
 				{
 					oLIM.Number = (iNumber);
 
@@ -555,7 +551,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 					int iLocalMinorNumber = 1;
 					foreach(clsLineItem oLI in oLIM.LineItems)
 					{
-						if (this.m_bUniqueMinorLineNumber)
+						if (m_bUniqueMinorLineNumber)
 						{
 							//each lim in the quote has a unique minor number sequence
 							this.SetLineItemNumber(ref iMinorNumber, oLI);
@@ -663,9 +659,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 			{
 				// When the precision is -1, no rounding is applied. Otherwise the value is rounded
 				// half away from zero, so at two places 0.125 becomes 0.13.
-				if (this.m_iPercentRoundingPrecision != -1)
+				if (m_iPercentRoundingPrecision != -1)
 				{
-					m_dTax1Manufacturer = Math.Round(value, this.m_iPercentRoundingPrecision, MidpointRounding.AwayFromZero);
+					m_dTax1Manufacturer = Math.Round(value, m_iPercentRoundingPrecision, MidpointRounding.AwayFromZero);
 				}
 				else
 				{
@@ -680,9 +676,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 			get{return m_dTax2Manufacturer;}
 			set
 			{
-				if (this.m_iPercentRoundingPrecision != -1)
+				if (m_iPercentRoundingPrecision != -1)
 				{
-					m_dTax2Manufacturer = Math.Round(value, this.m_iPercentRoundingPrecision, MidpointRounding.AwayFromZero);
+					m_dTax2Manufacturer = Math.Round(value, m_iPercentRoundingPrecision, MidpointRounding.AwayFromZero);
 				}
 				else
 				{
@@ -1216,9 +1212,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 					m_dDiscountPercent = -m_dDiscountPercent;
 				}
 
-				if (this.m_iPercentRoundingPrecision != -1)
+				if (m_iPercentRoundingPrecision != -1)
 				{
-					m_dDiscountPercent = Math.Round(this.m_dDiscountPercent, this.m_iPercentRoundingPrecision, MidpointRounding.AwayFromZero);
+					m_dDiscountPercent = Math.Round(this.m_dDiscountPercent, m_iPercentRoundingPrecision, MidpointRounding.AwayFromZero);
 				}
 			}
 			return m_dDiscountPercent;

@@ -3,16 +3,11 @@ using System.Collections.Generic;
 using System.Xml;
 using System.Xml.XPath;
 using System.Globalization;
-using ZALDETIA.CommonLibrary.Customers;
-using ZALDETIA.CommonLibrary.Users;
-using ZALDETIA.CommonLibrary.Catalog;
-using ZALDETIA.CommonLibrary.Configurator;
-using ZALDETIA.CommonLibrary.Exceptions;
 using WeltaRia.WebCommon;
 
 namespace ZALDETIA.CommonLibrary.Quotation
 {
-    public partial class clsQuotation : ZALDETIA.CommonLibrary.Serialization.WELLERIABinarySerialization
+    public partial class clsQuotation : WELLERIABinarySerialization
     {
         #region Public Functions
         /// <summary>
@@ -43,8 +38,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
             // result.
             m_dDiscountAmount = dExtendedListPrice - dExtendedCustomerPrice;
 
-            //Ref: SOD #17103 - Assure DiscountAmount is negative if MarkupType = Subtracted.
-            if (MarkupType == Markups.Subtracted)
+            //Ref: SOD #17103 - Assure DiscountAmount is negative if MarkupType = Discount.
+            if (MarkupType == MarkupTypes.Discount)
                 m_dDiscountAmount = -m_dDiscountAmount;
 
             // Rounding happens after the sign flip. AwayFromZero rounds 2.345 to 2.35 and -2.345
@@ -563,8 +558,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
             if (this.SpecialOrderUserRequestedReview == true)
                 return true;
 
-            // Any work status other than ApprovalNotStarted counts as special order data.
-            if (this.SpecialOrderWorkStatus != SpecialOrderWorkStatuses.ApprovalNotStarted)
+            // Any work status other than None counts as special order data.
+            if (this.SpecialOrderWorkStatus != SpecialOrderWorkStatuses.None)
                 return true;
 
             if (this.SpecialOrderQuoteSoft == true)
@@ -637,7 +632,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
             clsQuotation oClone = new clsQuotation(this);
 
             if (UseLatestQuoteHashCodeVersion)
-                oClone.HashCodeTypeVersion = QuoteHashCodeTypeVersion.Version5;
+                oClone.HashCodeTypeVersion = QuoteHashTypeStatic.LatestHashTypeVersion;
 
             //Null out the relationship to the original quote template
             //  when the quote is cloned. This way we can do comparisons
@@ -913,8 +908,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         public void OnSetQuoteDirty(bool heavy, clsQuotation quote)
         {
             // Nothing happens when no handler is attached.
-            if (this.QuoteSetDirty != null)
-                this.QuoteSetDirty(heavy, quote);
+            if (QuoteSetDirty != null)
+                QuoteSetDirty(heavy, quote);
         }
 
         /// <summary>
@@ -943,12 +938,12 @@ namespace ZALDETIA.CommonLibrary.Quotation
             {
                 foreach (clsLineItem pLI in pLIM.LineItems)
                 {
-                    if (pLI.ConfiguratorType == ConfiguratorType.Standard && !pLI.IsPKGenerated && 
+                    if (pLI.ConfiguratorType == ConfiguratorTypes.Standard && !pLI.IsPKGenerated && 
                         pLI.LeadTime == LeadTimeStatic.LEAD_TIME_NOT_CALCULATED && !pLI.Deleted && pLI.Canceled != CanceledStatus.True)
                         return false;
                     foreach (clsLineItem pMLI in pLI.LineItems)
                     {
-                        if (pMLI.ConfiguratorType == ConfiguratorType.Standard && !pMLI.IsPKGenerated && 
+                        if (pMLI.ConfiguratorType == ConfiguratorTypes.Standard && !pMLI.IsPKGenerated && 
                             pMLI.LeadTime == LeadTimeStatic.LEAD_TIME_NOT_CALCULATED && !pMLI.Deleted && pMLI.Canceled != CanceledStatus.True)
                             return false;
                     }

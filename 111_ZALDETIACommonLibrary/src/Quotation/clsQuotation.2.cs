@@ -4,11 +4,7 @@ using System.Collections.Generic;
 using System.Xml.Serialization;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.XmlHandling.ACS;
-using ZALDETIA.CommonLibrary.XmlHandling.ZALDETIA;
 using WeltaRia.WebCommon;
-using ZALDETIA.ParadigmSqlRetry;
-using WebServicesCommon;
 namespace ZALDETIA.CommonLibrary.Quotation
 {
 	public partial class clsQuotation:WELLERIABinarySerialization {

@@ -11,26 +11,14 @@ using System.Xml.Serialization;
 using System.Linq;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.UI.WinForm.ProgressIndicator;
-using ZALDETIA.CommonLibrary.UI.WinForm.ProgressIndicator.WorkMethodMetaData;
 using ZALDETIA.CommonLibrary.NameValue;
 
-using ZALDETIA.ExceptionRethrower;
-using ZALDETIA.ExceptionTracker.Public.PercolationHandlers;
-using ZALDETIA.CommonLibrary.Quotation.Parametric;
 using ZALDETIA.CommonLibrary.ABTesting;
-using ZALDETIA.CommonLibrary.Integration;
-using ZALDETIA.CommonLibrary.TrustedTransactionLayer;
 
 using TraceTool;
-using ZALDETIA.CommonLibrary.Shipping;
-using ZALDETIA.CommonLibrary.Turnout;
 using ZALDETIA.CommonLibrary.Hashing;
 
-using SerializationHelper = ZALDETIA.CommonLibrary.FENMEROWebCompatibleSerializationHelper;
-using ZALDETIA.CommonLibrary.Collections;
 
-using privacy = ZALDETIA.CommonLibrary.PrivacyManager.SystemPrivacyRules;
 using WeltaRia.WebCommon;
 
 
@@ -354,7 +342,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
             m_dtRetentionBillDate = DateTime.MinValue;
             m_ShippingBranchID = Guid.Empty;
 
-            TwoStepCompanyMarkupPriceType = TwoStepCompanyMarkupPriceTypes.None;
+            TwoStepCompanyMarkupPriceType = TwoStepCompanyMarkupPriceTypes.NotSet;
             TwoStepCompanyDiscounts = new TwoStepCompanyDiscountList();
             ShipDateExclusions = new ShipDateExclusionDictionary();
             ShipDateLocked = false;
@@ -391,7 +379,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 
             #region HashCodeTypeVersion
 
-            HashCodeTypeVersion = QuoteHashCodeTypeVersion.One;
+            HashCodeTypeVersion = QuoteHashCodeTypeVersion.Legacy;
 
             #endregion
         }
@@ -867,6 +855,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
             SetSpecialHeaderDataDate("EffectiveDate", this.EffectiveDate ?? this.DateRequested);
         }
 
+        /// <summary>
+        /// The overridden effective date is nullable and also paired with
+        /// m_bIsEffectiveDateOverridden; any code that sets one should keep the other in step,
+        /// since the flag and the null state can otherwise disagree.
+        /// </summary>
         private DateTime? m_oOverriddenEffectiveDate;
         /// <summary>
         /// when auto refresh in QBE book the current flag is set to 'default' and its get effected by
@@ -925,7 +918,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 
         #region LinePKAttribute
 
-        private clsNameValueList m_oLinePKAttributes;
         /// <summary>
         /// Sentinel doesn't have this quote information when it creates the XML. Filled in 
         /// once the XML comes back to the QuoteServer.
@@ -1404,7 +1396,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
             }
         }
 
-        private QuoteVerificationStatuses m_eQuoteVerificationStatus = QuoteVerificationStatuses.None;
         /// <summary>
         /// summary
         /// </summary>
@@ -1414,7 +1405,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
             set { m_eQuoteVerificationStatus = value; }
         }
 
-        private int m_iWorkflowQueueStatus = 1;
         /// <summary>
         /// Status of quote that is stored in workflow queue
         /// </summary>
@@ -1423,8 +1413,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
             get { return m_iWorkflowQueueStatus; }
             set { m_iWorkflowQueueStatus = value; }
         }
-
-        public DateTime m_dWorkflowQueueLastChangedDate;
 
         public DateTime WorkflowQueueLastChangedDate
         {
@@ -1451,8 +1439,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
             get { return m_gQuoteVerificationStatusModifiedUserID; }
             set { m_gQuoteVerificationStatusModifiedUserID = value; }
         }
-
-        private decimal m_mTotalSurtaxAmt;
 
         public decimal TotalSurtaxAmt
         {

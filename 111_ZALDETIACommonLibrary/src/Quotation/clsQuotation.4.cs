@@ -2,11 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Xml.Serialization;
-using ZALDETIA.CommonLibrary.Attributes;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.Logging;
-using ZALDETIA.CommonLibrary.PromotionPricing;
-using ZALDETIA.CommonLibrary.QuestionValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.WebCommon;
 
@@ -636,8 +632,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 
         public static QuoteHashCodeTypeVersion GetQuoteHashTypeVersion(clsQuotation quote)
         {
-            //   the original hash calculation method is version 1
-            return quote != null ? quote.HashCodeTypeVersion : QuoteHashCodeTypeVersion.OriginalMethod;
+            //   the original hash calculation method is Legacy
+            return quote != null ? quote.HashCodeTypeVersion : QuoteHashCodeTypeVersion.Legacy;
         }
     }
 }

@@ -1,3 +1,5 @@
+using QuoteStatusGroups = ZALDETIA.CommonLibrary.Quotation;
+using QuoteServiceTypes = ZALDETIA.CommonLibrary.Quotation;
 namespace ZALDETIA.CommonLibrary.Quotation
 {
 	using System;
@@ -5,14 +7,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	using System.Xml.Serialization;
 
 	using ZALDETIA.CommonLibrary.Scheduling;
-	using ZALDETIA.CommonLibrary.Util;
-	using ZALDETIA.CommonLibrary.Quotation.Money;
-	using ZALDETIA.CommonLibrary.Code;
-	using ZALDETIA.CommonLibrary.Globalization.Currency;
-	using ZALDETIA.CommonLibrary.Product.ProductPricing;
 
-	using WeltaRia.BusinessRules;
-	using WeltaRia.DataAccess;
 	using WeltaRia.WebCommon;
     using ZALDETIA.CommonLibrary.ABTesting;
 
@@ -51,7 +46,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 			// at the next field.
 			this.QuotePayments.LoadBinarySerialization(reader);
 			this.ChangeOrderNumber = reader.ReadInt32();
-			this.ChildType = (WeltaRia.WebCommon.ChildQuoteTypes)reader.ReadOptimizedInt32();
+			this.ChildType = (ChildQuoteTypes)reader.ReadOptimizedInt32();
 			this.ChildQuotes.LoadBinarySerialization(reader);
 			this.ClientID = reader.ReadGuid();
 			this.clientinfo.LoadBinarySerialization(reader);
@@ -100,7 +95,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 			{
 				// Deposit information is created only when its flag is set; otherwise the property
 				// is left as it was, which may be null.
-				this.DepositInformation = new WeltaRia.WebCommon.ExternalWebService.TradePlusPass.PaymentInformation();
+				this.DepositInformation = new PaymentInformation();
 				this.DepositInformation.LoadBinarySerialization(reader);
 			}
 			this.sDisclaimerPreference = reader.ReadString();
@@ -139,9 +134,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 				this.fMarginAmtPreference = reader.ReadSingle();
 			if (bitFlags["MarginPctPreference"])
 				this.fMarginPctPreference = reader.ReadSingle();
-			this.MarkupType = (ProductPricing.MarkupTypes)reader.ReadOptimizedInt32();
+			this.MarkupType = (MarkupTypes)reader.ReadOptimizedInt32();
 			if (bitFlags["MarkupTypeFromDealerPoint"])
-				this.m_eMarkupTypeFromDealerPoint = (ProductPricing.MarkupTypes)reader.ReadOptimizedInt32();
+				this.m_eMarkupTypeFromDealerPoint = (MarkupTypes)reader.ReadOptimizedInt32();
 			this.Model = reader.ReadString();
 			this.NewQuoteQuestionValuesNative = reader.ReadByteArray();
 			this.m_iNextChildNumber = reader.ReadInt32();
@@ -167,13 +162,13 @@ namespace ZALDETIA.CommonLibrary.Quotation
 			{
 				// Same rule as the deposit: a new payment object is built only when the flag says
 				// one was written.
-				this.PaymentInformation = new WeltaRia.WebCommon.ExternalWebService.TradePlusPass.PaymentInformation();
+				this.PaymentInformation = new PaymentInformation();
 				this.PaymentInformation.LoadBinarySerialization(reader);
 			}
 			this.PayTermsCode = reader.ReadString();
 			// The machine and user identifiers are read into a local copy and assigned as one
 			// value, so the property is set once with both parts filled.
-			WeltaRia.BusinessRules.PersonalInfoTag personalInfoTag = default(WeltaRia.BusinessRules.PersonalInfoTag);
+			PersonalInfoTag personalInfoTag = default(PersonalInfoTag);
 			personalInfoTag.gMachineID = reader.ReadGuid();
 			personalInfoTag.gUserID = reader.ReadGuid();
 			this.PIT = personalInfoTag;
@@ -335,8 +330,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 			this.WindowStore = reader.ReadInt32();
 			this.XMLAcknowledgement = reader.ReadString();
 			this.XMLCertificate = reader.ReadString();
-			this.ConstructionType = (WeltaRia.WebCommon.QuoteConstructionType)reader.ReadInt32();
-			this.ConstructionSubType = (WeltaRia.WebCommon.QuoteConstructionSubType)reader.ReadInt32();
+			this.ConstructionType = (QuoteConstructionType)reader.ReadInt32();
+			this.ConstructionSubType = (QuoteConstructionSubType)reader.ReadInt32();
 			this.BusinessSegment = reader.ReadOptimizedInt32();
 			this.OrderType = reader.ReadOptimizedInt32();
 			this.TeamMember = reader.ReadString();

@@ -7,7 +7,6 @@ using Microsoft.VisualBasic;
 
 using WeltaRia.WebCommon;
 
-using PIT_TraceTool;
 
 namespace ZALDETIA.CommonLibrary.Quotation
 {

@@ -3,14 +3,7 @@ using System.Data.SqlTypes;
 using System.Data.SqlClient;
 using System.ComponentModel;
 using WeltaRia.WebCommon;
-using ZALDETIA.CommonLibrary.Common;
-using ZALDETIA.Common.FENMEROAttributes;
-using ZALDETIA.CommonLibrary.FENMERODataValidation;
-using ZALDETIA.CommonLibrary.Common.DisplayFormatters;
 using System.Security.Cryptography;
-using FormattingService = ZALDETIA.CommonLibrary.Common.DisplayFormatters.FormattingService;
-using WeltaRia.WebCommon.DataValidation;
-using CommonLibrary.Common;
 
 namespace ZALDETIA.CommonLibrary.Quotation
 {

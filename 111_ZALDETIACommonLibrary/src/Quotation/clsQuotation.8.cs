@@ -1,14 +1,10 @@
 using System;
 using WeltaRia.WebCommon;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.PriceLevels;
 using System.Collections;
 using System.Collections.Generic;
-using ZALDETIA.CommonLibrary.Tools. Interfaces;
-using ZALDETIA.CommonLibrary.Tax;
 using Ionic.Zlib;
 using System.Linq;
-using ZALDETIA.CommonLibrary.UtilitySupport.Shared;
 
 namespace ZALDETIA.CommonLibrary.Quotation
 {
@@ -77,7 +73,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 
             if (LineItemMasters != null && LineItemMasters.Count > 0)
             {
-                foreach (var liLineItemMaster in LineItemMasters)
+                foreach (clsLineItemMaster liLineItemMaster in LineItemMasters)
                 {
                     if (!liLineItemMaster.Branded) continue;
                     foreach (var brandID in liLineItemMaster.GetBrandIDs())

@@ -1,8 +1,4 @@
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.Contracts;
-using ZALDETIA.Contracts.DocumentManagement;
-using ZALDETIA.CoreServices.Common;
-using ZALDETIA.DataService;
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -19,49 +15,7 @@ namespace ZALDETIA.CommonLibrary.Quotation {
     /// <summary>
     /// A client-side place holder object for lot/owner details
     /// </summary>
-    public class clsQuotation : WELLERIABinarySerialization {
-        private QuoteStatus status;
-        private string m_sClientIntegrationID;
-        private string m_sClientIntegrationID2;
-        /// <summary>
-        /// This is the status of quote in the "Workflow Queue" workspace of project management view
-        /// </summary>
-        public int WorkflowQueueQuoteStatus { get; set; }
-        public string TeamMember { get; set; }
-        /// <summary>
-        /// Quotation's linked shipping information. one-on-one mapping
-        /// </summary>
-        public QuoteShippingInfo quoteShippingInfo { get; set; }
-        public QuoteBillingInfo QuoteBillingInfo { get; set; }
-        public QuoteTypes QuoteType { get; set; }
-        public ChildQuoteTypes ChildType { get; set; }
-        public Guid TwoStepCompanyID { get; set; }
-        public DealerVendorQuoteList DealerVendors { get; set; }
-        public PersonalInfoTag PIT { get; set; }
-        public Guid QuotationID { get; set; }
-        public LineItemMasterList LineItemMasters { get; set; }
-        public Guid ClientID { get; set; }
-        public string PONumber { get; set; }
-        public string DealerPONumber { get; set; }
-        public string IntegrationID { get; set; }
-        public DateTime LastServerUpdate { get; set; }
-        public DateTime CreationDate { get; set; }
-        public ArrayList ExtraFields { get; set; }
-        public string QuotationName { get; set; }
-        public string UserQuoteNumber { get; set; }
-        public string QuoteNumber { get; set; }
-        public string ProjectName { get; set; }
-        public CustomOrderVerificationFields OrderVerificationFields { get; set; }
-        public ClientsStruct clientinfo { get; set; }
-        public string Notes { get; set; }
-        public Opportunity Opportunity { get; set; }
-        public string Lot { get; set; }
-        public ScheduledStatus ManufacturingStatus { get; set; }
-        public DateTime SiteMeasurementDate { get; set; }
-
-        public string SalesRepCode { get; set; }
-
-        public TouchQuoteData TouchQuote { get; set; }
+    public partial class clsQuotation : WELLERIABinarySerialization {
 
         /// <summary>
         /// Builds the search record as one "quote" element whose children carry their data in a
@@ -413,7 +367,6 @@ namespace ZALDETIA.CommonLibrary.Quotation {
             writer.WriteEndElement();
 
             writer.WriteStartElement("userid");
-            if (PIT != null)
             {
                 writer.WriteAttributeString("Value", PIT.gUserID.ToString());
             }

@@ -3,14 +3,11 @@ using System.Collections;
 using System.Collections.Generic;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.ClientOptions;
 using ZALDETIA.CommonLibrary.Preferences;
 using WeltaRia.WebCommon;
-using ZALDETIA.CustomOrderVerification;
 using TraceTool;
 using System.Linq;
 using ZALDETIA.CommonLibrary.Scheduling;
-using clsAdHocManaged = ZALDETIA.WELLERIA.clsAdHocManaged;
 
 namespace ZALDETIA.CommonLibrary.Quotation
 {
@@ -73,7 +70,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
         private int m_iPOStatusCode = Quote.acIGNORE; // mem leftover from I/1 days
 		private CanceledStatus m_eCanceled;
         private DateTime dtFirstOrderDate;
-        private DateTime m_dtCustomerDeliveryDate; 
         private QuoteTypes qtQuoteType;
         private bool bReadOnly;
         /// <summary>
@@ -169,9 +165,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
         /// A new quote begins with verification Pending, not completed.
         /// </summary>
         private QuoteVerificationStatuses m_eQuoteVerificationStatus = QuoteVerificationStatuses.Pending;
-        private Guid m_gQuoteVerificationCompletedUserID;
-        private Guid m_gQuoteVerificationStatusModifiedUserID;
-        private bool m_bForceQuoteVerification;
         private int m_iWorkflowQueueStatus = 0;
         /// <summary>
         /// Set from the local clock when the object is built, so a freshly constructed quote
@@ -184,7 +177,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         /// <summary>
         /// The two-step markup price type starts at None until a two-step company is applied.
         /// </summary>
-        private WeltaRia.WebCommon.TwoStepCompanyMarkupPriceTypes m_eTwoStepCompanyMarkupPriceType = WeltaRia.WebCommon.TwoStepCompanyMarkupPriceTypes.None;
+        private WeltaRia.WebCommon.TwoStepCompanyMarkupPriceTypes m_eTwoStepCompanyMarkupPriceType = WeltaRia.WebCommon.TwoStepCompanyMarkupPriceTypes.NotSet;
         private int m_iClientTaxCodeID;
         private SetupChargeList alSetupCharges;
         private bool bSendOrderAcknowledgement;
@@ -275,12 +268,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
         private DateTime m_dtPriceProtectionDate;
         private bool m_PriceProtection;
         private PriceProtectionStatuses m_ePriceProtectionStatus;
-        private byte m_btCustom1Tiny;
-        private byte m_btCustom2Tiny;
-        private byte m_btCustom3Tiny;
-        private byte m_btCustom4Tiny;
-        private byte m_btCustom5Tiny;
-        private byte m_btCustom6Tiny;
         private string m_sCreditRGA;
 	    private Boolean m_CreditPriorYear;
         private bool m_CreditInternal;
@@ -352,20 +339,12 @@ namespace ZALDETIA.CommonLibrary.Quotation
         /// requires an explicit conversion.
         /// </summary>
         private decimal m_decDevFundEst;
-        /// <summary>
-        /// The overridden effective date is nullable and also paired with
-        /// m_bIsEffectiveDateOverridden; any code that sets one should keep the other in step,
-        /// since the flag and the null state can otherwise disagree.
-        /// </summary>
-        private DateTime? m_oOverriddenEffectiveDate;
-        private bool m_bIsEffectiveDateOverridden;
         #endregion
 
         #region EVENTS
-        public delegate void OnQuoteSetDirtyHandler();
         /// <summary>
         /// The event is static, so one subscription hears every clsQuotation instance. The handler
-        /// takes no arguments and cannot tell which quote went dirty. A subscriber stays referenced
+        /// is told whether the edit was heavy and which quote went dirty. A subscriber stays referenced
         /// by this event until it unsubscribes.
         /// </summary>
         public static event OnQuoteSetDirtyHandler QuoteSetDirty;

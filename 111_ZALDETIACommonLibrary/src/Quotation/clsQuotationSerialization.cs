@@ -36,10 +36,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
             // this quote's user.
             oRaw = new clsQuotation(pit);
             
-            // The baseline is pinned to Version0, so the HashCodeTypeVersion element near the end
+            // The baseline is pinned to Legacy, so the HashCodeTypeVersion element near the end
             // is written whenever this quote uses any other hash version, whatever the constructor
             // default is.
-            oRaw.HashCodeTypeVersion = QuoteHashCodeTypeVersion.Version0;
+            oRaw.HashCodeTypeVersion = QuoteHashCodeTypeVersion.Legacy;
 
             w.WriteStartElement("quote");
             //write out an attribute for the datetime

@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using ZALDETIA.CommonLibrary.DataSets;
 using System.Xml;
 using System.Text;
 

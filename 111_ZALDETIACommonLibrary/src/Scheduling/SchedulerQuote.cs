@@ -22,7 +22,7 @@ namespace ZALDETIA.CommonLibrary.Scheduling
         /// Status of the quote. The constructor sets it to new Status(), so it starts as that
         /// default value rather than unset.
         /// </summary>
-        private Status m_eStatus;
+        private Quotation.QuoteStatus m_eStatus;
         /// <summary>
         /// The date requested
         /// </summary>
@@ -83,7 +83,7 @@ namespace ZALDETIA.CommonLibrary.Scheduling
             // against these values, not null, to detect an unfilled quote.
             m_gQuoteID = Guid.Empty;
             m_sQuoteNumber = "None";
-            m_eStatus = new Status();
+            m_eStatus = new Quotation.QuoteStatus();
             // DateTime.Today is read once, at construction, so the default is midnight of the day
             // the object was created.
             m_dtRequestedDate = DateTime.Today;
@@ -132,7 +132,7 @@ namespace ZALDETIA.CommonLibrary.Scheduling
         /// <summary>
         /// Gets or Sets the status of the Scheduler Quote
         /// </summary>
-        public Status Status
+        public Quotation.QuoteStatus Status
         {
             get
             {

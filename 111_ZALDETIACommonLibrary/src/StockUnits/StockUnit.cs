@@ -4,11 +4,9 @@ using System.Text;
 using System.Xml;
 using System.Xml.Serialization;
 
-using ZALDETIA.CommonLibrary.WebServices;
 
 using WeltaRia.WebCommon;
 
-using ZALDETIA.CommonLibrary.Logging;
 
 namespace ZALDETIA.CommonLibrary.StockUnits
 {

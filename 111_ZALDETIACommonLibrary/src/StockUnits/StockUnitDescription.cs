@@ -2,7 +2,6 @@ using System;
 using System.Xml;
 using System.Text;
 
-using ZALDETIA.CommonLibrary.Data;
 using WeltaRia.WebCommon;
 
 namespace ZALDETIA.CommonLibrary.StockUnits

@@ -2,7 +2,6 @@ using System;
 using System.Xml;
 using System.Text;
 using WeltaRia.WebCommon;
-using ZALDETIA.CommonLibrary.Logging;
 
 namespace ZALDETIA.CommonLibrary.StockUnits
 {

@@ -1,7 +1,6 @@
 using System;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Data;
 using ZALDETIA.CommonLibrary.NameValue;
 
 using WeltaRia.WebCommon;

@@ -2,7 +2,6 @@ using System;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.Data;
 
 using WeltaRia.WebCommon;
 

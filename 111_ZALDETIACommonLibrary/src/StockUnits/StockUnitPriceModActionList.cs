@@ -4,7 +4,6 @@ using System.Linq;
 
 using WeltaRia.WebCommon;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.Logging;
 
 namespace ZALDETIA.CommonLibrary.StockUnits
 {

@@ -1081,7 +1081,7 @@ namespace ZALDETIA.LocalDataAccess
         private static byte[] GetPasswordEncKey()
         {
             // the stored key bytes are kept in reverse order
-            return new byte[32].Reverse().ToArray();
+            return Enumerable.Reverse(new byte[32]).ToArray();
         }
     }
 }

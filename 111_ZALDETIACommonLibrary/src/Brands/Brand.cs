@@ -1,0 +1,47 @@
+// Brand: missing from the first commit; written from its callers (BrandsHelper fills it from the Brands table and
+// the HotFixDatabases table; performance data, preferences and the quote read it). One product brand and its PK database.
+using System.Data.SqlClient;
+
+namespace ZALDETIA.CommonLibrary.Brands
+{
+    public class Brand
+    {
+        public int BrandID { get; set; }
+        public BrandStatus Status { get; set; }
+        public string BackendName { get; set; }
+        public string DisplayName { get; set; }
+        public string DatabaseName { get; set; }
+        public string Description { get; set; }
+        public string ProductTreeImageLocation { get; set; }
+        public string PKVendorBackendName { get; set; }
+        public int PublishBrandID { get; set; }
+        public bool IsTopLevel { get; set; }
+        public string InfoLinkURL { get; set; }
+        public string InfoLinkIconURL { get; set; }
+        public string InfoLinkToolTipMessage { get; set; }
+        public bool UseRandomBaseAddresses { get; set; }
+        public int StartingBaseAddress { get; set; }
+        public bool DefinesNomenclature { get; set; }
+        public bool IsHotFix { get; set; }
+        public bool IsHotFixMainDB { get; set; }
+        public int PKVersion { get; set; }
+
+        /// <summary>
+        /// A hotfix database gets an ID of its own, above every real brand's (BrandsHelper.SetHotFixBrandIDs).
+        /// </summary>
+        public void SetHotFixBrandID(int brandID)
+        {
+            BrandID = brandID;
+        }
+
+        /// <summary>
+        /// The same SQL Server connection string pointed at the brand's database.
+        /// </summary>
+        public static string CreateBrandedParadigmPlusConnectionStringFromParadigmPlusConnectionString(string connectionString, string databaseName)
+        {
+            SqlConnectionStringBuilder builder = new SqlConnectionStringBuilder(connectionString);
+            builder.InitialCatalog = databaseName;
+            return builder.ConnectionString;
+        }
+    }
+}

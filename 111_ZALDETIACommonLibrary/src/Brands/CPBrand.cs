@@ -1,0 +1,30 @@
+// CPBrand: missing from the first commit; written from its callers (121 fills it from the brands procedure; the
+// quote looks promotions up by it). A brand as the Centerpoint server lists it.
+using System;
+using System.Xml;
+
+namespace ZALDETIA.CommonLibrary.Brands
+{
+    public class CPBrand
+    {
+        public int BrandID { get; set; }
+        public string DisplayName { get; set; }
+        public BrandStatus Status { get; set; }
+        public string PKVendorBackendName { get; set; }
+        public string ProductTreeImageLocation { get; set; }
+
+        public void LoadSerialization(XmlNode node)
+        {
+            XmlNode child = node.SelectSingleNode("BrandID");
+            if (child != null) BrandID = Convert.ToInt32(child.InnerText);
+            child = node.SelectSingleNode("DisplayName");
+            if (child != null) DisplayName = child.InnerText;
+            child = node.SelectSingleNode("Status");
+            if (child != null) Status = (BrandStatus)Convert.ToInt32(child.InnerText);
+            child = node.SelectSingleNode("PKVendorBackendName");
+            if (child != null) PKVendorBackendName = child.InnerText;
+            child = node.SelectSingleNode("ProductTreeImageLocation");
+            if (child != null) ProductTreeImageLocation = child.InnerText;
+        }
+    }
+}

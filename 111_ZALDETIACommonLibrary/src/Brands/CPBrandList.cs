@@ -1,0 +1,21 @@
+// CPBrandList: missing from the first commit; written from its callers (RemoteDataAccessGetMiscDataParam loads it
+// from the CPBrands node; the quote searches it). The brands the Centerpoint server lists, one CPBrand element each.
+using System.Collections.Generic;
+using System.Xml;
+
+namespace ZALDETIA.CommonLibrary.Brands
+{
+    public class CPBrandList : List<CPBrand>
+    {
+        public void LoadSerialization(XmlNode node)
+        {
+            Clear();
+            foreach (XmlNode child in node.ChildNodes)
+            {
+                CPBrand brand = new CPBrand();
+                brand.LoadSerialization(child);
+                Add(brand);
+            }
+        }
+    }
+}

@@ -1,0 +1,8 @@
+// CenterpointViewTypes: missing from the first commit; written from its callers. The kinds of saved Centerpoint views; stored as its integer.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum CenterpointViewTypes
+    {
+        ProjectGrid = 0
+    }
+}

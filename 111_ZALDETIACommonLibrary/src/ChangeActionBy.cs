@@ -1,0 +1,7 @@
+// ChangeActionBy: missing from the first commit; written from its callers. Where a client grouping change was made; stored as its integer.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum ChangeActionBy
+    {
+    }
+}

@@ -1,0 +1,8 @@
+// CreditCardTypes: missing from the first commit; written from its callers. The card type of a payment.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum CreditCardTypes
+    {
+        None = 0
+    }
+}

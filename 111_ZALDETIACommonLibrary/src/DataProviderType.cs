@@ -1,0 +1,12 @@
+// DataProviderType: missing from the first commit; written from its callers. The kind of database a connection reaches (the local database factory and its callers).
+namespace ZALDETIA.CommonLibrary
+{
+    public enum DataProviderType
+    {
+        OleDb = 0,
+        SQLite = 1,
+        SQLCE = 2,
+        SqlServer = 3,
+        Access = OleDb
+    }
+}

@@ -1,0 +1,93 @@
+// DiscountEffectiveDate: missing from the first commit; written from its callers (Discount keeps a list of them;
+// 121 reads them from the discount value periods). A discount percent and the dates it holds between.
+using System;
+using System.Globalization;
+using System.Xml;
+using WeltaRia.WebCommon;
+
+namespace ZALDETIA.CommonLibrary
+{
+    public class DiscountEffectiveDate : WELLERIABinarySerialization
+    {
+        private const short m_iBinarySerializeVersion = 1;
+
+        public Guid DiscountID { get; set; }
+        public float Percent { get; set; }
+        public DateTime StartDate { get; set; }
+        public DateTime EndDate { get; set; }
+        public DateTime LastUpdated { get; set; }
+
+        internal void GetSerialization(XmlWriter writer, string elementName)
+        {
+            writer.WriteStartElement(elementName);
+            writer.WriteElementString("DiscountID", DiscountID.ToString());
+            writer.WriteElementString("Percent", Percent.ToString(CultureInfo.InvariantCulture));
+            writer.WriteElementString("StartDate", StartDate.ToString("o", CultureInfo.InvariantCulture));
+            writer.WriteElementString("EndDate", EndDate.ToString("o", CultureInfo.InvariantCulture));
+            writer.WriteElementString("LastUpdated", LastUpdated.ToString("o", CultureInfo.InvariantCulture));
+            WriteOwner(writer);
+            writer.WriteEndElement();
+        }
+
+        internal void LoadSerialization(XmlNode node)
+        {
+            DiscountID = new Guid(node.SelectSingleNode("DiscountID").InnerText);
+            Percent = float.Parse(node.SelectSingleNode("Percent").InnerText, CultureInfo.InvariantCulture);
+            StartDate = DateTime.Parse(node.SelectSingleNode("StartDate").InnerText, CultureInfo.InvariantCulture, DateTimeStyles.RoundtripKind);
+            EndDate = DateTime.Parse(node.SelectSingleNode("EndDate").InnerText, CultureInfo.InvariantCulture, DateTimeStyles.RoundtripKind);
+            LastUpdated = DateTime.Parse(node.SelectSingleNode("LastUpdated").InnerText, CultureInfo.InvariantCulture, DateTimeStyles.RoundtripKind);
+            LoadOwner(node);
+        }
+
+        /// <summary>The client or ship-to address the period belongs to, in the derived kinds.</summary>
+        protected virtual void WriteOwner(XmlWriter writer) { }
+        protected virtual void LoadOwner(XmlNode node) { }
+        protected virtual void WriteOwner(SerializationWriter writer) { }
+        protected virtual void LoadOwner(SerializationReader reader) { }
+
+        protected override byte[] GetBinarySerialization(SerializationWriter writer, bool CalledFromParent)
+        {
+            writer.WriteOptimized(m_iBinarySerializeVersion);
+            writer.Write(DiscountID);
+            writer.Write(Percent);
+            writer.Write(StartDate.ToBinary());
+            writer.Write(EndDate.ToBinary());
+            writer.Write(LastUpdated.ToBinary());
+            WriteOwner(writer);
+            return SerializationWriter.ReturnData(writer, CalledFromParent);
+        }
+
+        protected override void LoadBinarySerialization(SerializationReader reader, bool CalledFromParent)
+        {
+            if (reader.ReadOptimizedInt16() != m_iBinarySerializeVersion)
+                throw new Exception(SerializationReader.GetVersionMismatchMessage());
+            DiscountID = reader.ReadGuid();
+            Percent = reader.ReadSingle();
+            StartDate = DateTime.FromBinary(reader.ReadInt64());
+            EndDate = DateTime.FromBinary(reader.ReadInt64());
+            LastUpdated = DateTime.FromBinary(reader.ReadInt64());
+            LoadOwner(reader);
+            if (!CalledFromParent) reader.Close();
+        }
+    }
+
+    /// <summary>A client's own period of a discount (ClientDiscount keeps a list of them).</summary>
+    public class ClientDiscountEffectiveDate : DiscountEffectiveDate
+    {
+        public Guid ClientID { get; set; }
+        protected override void WriteOwner(XmlWriter writer) { writer.WriteElementString("ClientID", ClientID.ToString()); }
+        protected override void LoadOwner(XmlNode node) { ClientID = new Guid(node.SelectSingleNode("ClientID").InnerText); }
+        protected override void WriteOwner(SerializationWriter writer) { writer.Write(ClientID); }
+        protected override void LoadOwner(SerializationReader reader) { ClientID = reader.ReadGuid(); }
+    }
+
+    /// <summary>A ship-to address's own period of a discount (ClientShipAddrDiscount keeps a list of them).</summary>
+    public class ClientShipAddrDiscountEffectiveDate : DiscountEffectiveDate
+    {
+        public Guid ClientShipAddrID { get; set; }
+        protected override void WriteOwner(XmlWriter writer) { writer.WriteElementString("ClientShipAddrID", ClientShipAddrID.ToString()); }
+        protected override void LoadOwner(XmlNode node) { ClientShipAddrID = new Guid(node.SelectSingleNode("ClientShipAddrID").InnerText); }
+        protected override void WriteOwner(SerializationWriter writer) { writer.Write(ClientShipAddrID); }
+        protected override void LoadOwner(SerializationReader reader) { ClientShipAddrID = reader.ReadGuid(); }
+    }
+}

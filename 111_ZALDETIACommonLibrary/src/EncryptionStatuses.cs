@@ -1,0 +1,8 @@
+// EncryptionStatuses: missing from the first commit; written from its callers. Whether a value is encrypted.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum EncryptionStatuses
+    {
+        Enabled = 0
+    }
+}

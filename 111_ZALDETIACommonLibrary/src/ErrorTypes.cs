@@ -1,0 +1,8 @@
+// ErrorTypes: missing from the first commit; written from its callers. The severity of a recorded error.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum ErrorTypes
+    {
+        Error = 0
+    }
+}

@@ -1,0 +1,10 @@
+// ExcludeFromVendorExportChangedType: missing from the first commit; written from its callers. How a group's exclude-from-vendor-export setting changed.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum ExcludeFromVendorExportChangedType
+    {
+        NoChange = 0,
+        FalseToTrue = 1,
+        TrueToFalse = 2
+    }
+}

@@ -1,0 +1,8 @@
+// FaxNumberForFaxFormType: missing from the first commit; written from its callers. Whose fax number the fax form offers.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum FaxNumberForFaxFormType
+    {
+        Client = 0
+    }
+}

@@ -1,0 +1,7 @@
+// FaxStatuses: missing from the first commit; written from its callers. The state of a fax queue entry; stored as its integer.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum FaxStatuses
+    {
+    }
+}

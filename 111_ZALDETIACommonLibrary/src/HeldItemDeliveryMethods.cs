@@ -1,0 +1,8 @@
+// HeldItemDeliveryMethods: missing from the first commit; written from its callers. How a held item is delivered.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum HeldItemDeliveryMethods
+    {
+        None = 0
+    }
+}

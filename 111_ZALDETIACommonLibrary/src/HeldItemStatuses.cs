@@ -1,0 +1,8 @@
+// HeldItemStatuses: missing from the first commit; written from its callers. The state of a held item.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum HeldItemStatuses
+    {
+        None = 0
+    }
+}

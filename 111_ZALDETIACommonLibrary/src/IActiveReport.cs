@@ -1,0 +1,13 @@
+// IActiveReport: missing from the first commit; written from its callers. A stored report as the scheduler and
+// reporting parts read it (ActiveReport implements it, and 062's SchedulerActiveReport).
+namespace ZALDETIA.CommonLibrary
+{
+    public interface IActiveReport
+    {
+        string ID { get; set; }
+        string Name { get; set; }
+        string Definition { get; set; }
+        string RecordSetPattern { get; set; }
+        int ViewID { get; set; }
+    }
+}

@@ -1,0 +1,11 @@
+// IPCStatus: missing from the first commit; written from its callers. Whether another running copy of a program
+// answers (FENMEROProcess.CheckIPC).
+namespace ZALDETIA.CommonLibrary
+{
+    public enum IPCStatus
+    {
+        False = 0,
+        True = 1,
+        Error = 2
+    }
+}

@@ -1,0 +1,8 @@
+// InTreeTypes: missing from the first commit; written from its callers. The kind of a product tree node.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum InTreeTypes
+    {
+        RetailProductCategory = 0
+    }
+}

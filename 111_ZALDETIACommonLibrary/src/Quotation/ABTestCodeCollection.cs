@@ -1,0 +1,121 @@
+// The A/B test codes of a quote (missing from the first commit), at most one per code, with their XML and binary forms.
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Xml;
+using WeltaRia.WebCommon;
+
+namespace ZALDETIA.CommonLibrary.ABTesting
+{
+    public class ABTestCodeCollection : List<ABTestCode>
+    {
+        private const short m_iBinarySerializeVersion = 1;
+
+        public ABTestCodeCollection()
+        {
+        }
+
+        public ABTestCodeCollection(SerializationReader reader)
+        {
+            if (reader.ReadOptimizedInt16() != m_iBinarySerializeVersion)
+                throw new System.Exception(SerializationReader.GetVersionMismatchMessage());
+            int count = reader.ReadOptimizedInt32();
+            for (int i = 0; i < count; i++)
+                AddTestCode(reader.ReadString(), reader.ReadString(),
+                    (ABTestGroup)reader.ReadOptimizedInt32(), (ABTestGroupReason)reader.ReadOptimizedInt32());
+        }
+
+        public bool HasTestCode(string code)
+        {
+            return this.Any(c => c.Code == code);
+        }
+
+        /// <summary>
+        /// A code already in the collection is replaced.
+        /// </summary>
+        public void AddTestCode(ABTestCode code)
+        {
+            RemoveAll(c => c.Code == code.Code);
+            Add(code);
+        }
+
+        public void AddTestCode(string code, string actionCode, ABTestGroup group, ABTestGroupReason reason)
+        {
+            AddTestCode(new ABTestCode(code, actionCode, group, reason));
+        }
+
+        public ABTestCodeCollection Clone()
+        {
+            ABTestCodeCollection clone = new ABTestCodeCollection();
+            clone.AddRange(this);
+            return clone;
+        }
+
+        /// <summary>
+        /// The same codes and groups, with Alternate as the reason for each.
+        /// </summary>
+        public ABTestCodeCollection CloneForAlternate()
+        {
+            return CloneWithReason(ABTestGroupReason.Alternate);
+        }
+
+        /// <summary>
+        /// The same codes and groups, with Copy as the reason for each.
+        /// </summary>
+        public ABTestCodeCollection CloneForCopy()
+        {
+            return CloneWithReason(ABTestGroupReason.Copy);
+        }
+
+        private ABTestCodeCollection CloneWithReason(ABTestGroupReason reason)
+        {
+            ABTestCodeCollection clone = new ABTestCodeCollection();
+            foreach (ABTestCode code in this)
+                clone.AddTestCode(code.Code, code.ActionCode, code.Group, reason);
+            return clone;
+        }
+
+        /// <summary>
+        /// Writes one ABTestCodes element holding an ABTestCode element per code.
+        /// </summary>
+        public void WriteSerialization(XmlWriter w)
+        {
+            w.WriteStartElement("ABTestCodes");
+            foreach (ABTestCode code in this)
+            {
+                w.WriteStartElement("ABTestCode");
+                w.WriteAttributeString("Code", code.Code);
+                w.WriteAttributeString("ActionCode", code.ActionCode);
+                w.WriteAttributeString("Group", ((int)code.Group).ToString());
+                w.WriteAttributeString("Reason", ((int)code.Reason).ToString());
+                w.WriteEndElement();
+            }
+            w.WriteEndElement();
+        }
+
+        /// <summary>
+        /// Reads the ABTestCodes element that WriteSerialization wrote, replacing the codes held.
+        /// </summary>
+        public void LoadSerialization(XmlNode node)
+        {
+            Clear();
+            foreach (XmlNode child in node.SelectNodes("ABTestCode"))
+                AddTestCode(child.Attributes["Code"].Value, child.Attributes["ActionCode"].Value,
+                    (ABTestGroup)int.Parse(child.Attributes["Group"].Value),
+                    (ABTestGroupReason)int.Parse(child.Attributes["Reason"].Value));
+        }
+
+        public void GetBinarySerialization(SerializationWriter writer)
+        {
+            writer.WriteOptimized(m_iBinarySerializeVersion);
+            writer.WriteOptimized(Count);
+            foreach (ABTestCode code in this)
+            {
+                writer.Write(code.Code);
+                writer.Write(code.ActionCode);
+                writer.WriteOptimized((int)code.Group);
+                writer.WriteOptimized((int)code.Reason);
+            }
+        }
+    }
+}

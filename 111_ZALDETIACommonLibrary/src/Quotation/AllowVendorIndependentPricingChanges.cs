@@ -1,0 +1,10 @@
+// When the vendor-independent pricing of a line item master may change (missing from the first commit).
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+    public enum AllowVendorIndependentPricingChanges
+    {
+        Never = 0,
+        OrderedVendorQuotesOnly = 1,
+        Always = 2
+    }
+}

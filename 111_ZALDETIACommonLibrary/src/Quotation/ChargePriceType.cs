@@ -1,0 +1,9 @@
+// How a charge's price is given (missing from the first commit): a flat amount (the default) or a fraction of the total.
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+    public enum ChargePriceType
+    {
+        flat = 0,
+        pct = 1
+    }
+}

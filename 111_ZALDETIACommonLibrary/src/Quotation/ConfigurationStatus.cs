@@ -1,0 +1,8 @@
+// The configuration status of a line (missing from the first commit); stored as its number.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum ConfigurationStatus
+    {
+        None = 0
+    }
+}

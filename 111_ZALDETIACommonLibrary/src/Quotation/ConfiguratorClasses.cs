@@ -1,0 +1,8 @@
+// Which configurator class loads a line or a test (missing from the first commit); the primary one is the default.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum ConfiguratorClasses
+    {
+        Primary = 0
+    }
+}

@@ -1,0 +1,12 @@
+// The customer pricing options of a line (missing from the first commit): flags, tested with &.
+using System;
+
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+    [Flags]
+    public enum CustomerPricingOptions
+    {
+        Standard = 0,
+        IgnoreProfiles = 1
+    }
+}

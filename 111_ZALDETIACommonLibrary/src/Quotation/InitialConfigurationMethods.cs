@@ -1,0 +1,7 @@
+// How a line item master was first configured (missing from the first commit); kept only as the stored number.
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+    public enum InitialConfigurationMethods
+    {
+    }
+}

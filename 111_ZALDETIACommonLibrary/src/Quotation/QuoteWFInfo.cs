@@ -1,0 +1,92 @@
+// A quote's workflow (missing from the first commit): its workflow ID, its tasks and the links between them.
+using System;
+using System.Text;
+using System.Xml;
+using WeltaRia.WebCommon;
+
+namespace ZALDETIA.CommonLibrary
+{
+    public class QuoteWFInfo : WELLERIABinarySerialization
+    {
+        private const short m_iBinarySerializeVersion = 1;
+
+        public QuoteWFInfo()
+        {
+            Tasks = new QuoteTaskList();
+            TaskLinks = new QuoteWFLinkList();
+        }
+
+        /// <summary>
+        /// 0 while the quote has no workflow; the quote writes this object only when it is above 0.
+        /// </summary>
+        public int WorkflowID { get; set; }
+
+        public QuoteTaskList Tasks { get; private set; }
+
+        public QuoteWFLinkList TaskLinks { get; private set; }
+
+        /// <summary>
+        /// Points both ends of every link at the task of the same SerializationGuid in Tasks.
+        /// </summary>
+        public void UpdateLinks()
+        {
+            QuoteWFLinkList links = TaskLinks.Clone(Tasks);
+            TaskLinks.Clear();
+            TaskLinks.AddRange(links);
+        }
+
+        /// <summary>
+        /// The inner XML of the quote's QuoteWFInfo element: WorkflowID, QuoteTaskList, QuoteWFLinkList.
+        /// </summary>
+        public string GetSerialization()
+        {
+            StringBuilder sb = new StringBuilder();
+            XmlWriterSettings settings = XmlSettingHelper.GetSettings();
+            settings.ConformanceLevel = ConformanceLevel.Fragment;
+            XmlWriter w = XmlWriter.Create(sb, settings);
+            w.WriteElementString("WorkflowID", WorkflowID.ToString(System.Globalization.CultureInfo.InvariantCulture));
+            w.WriteRaw(Tasks.GetSerialization());
+            w.WriteRaw(TaskLinks.GetSerialization());
+            w.Flush();
+            w.Close();
+            return sb.ToString();
+        }
+
+        public void LoadSerialization(string innerXml)
+        {
+            XmlDocument doc = new XmlDocument();
+            doc.LoadXml("<QuoteWFInfo>" + innerXml + "</QuoteWFInfo>");
+            XmlNode node = doc.DocumentElement.SelectSingleNode("WorkflowID");
+            if (node != null)
+                WorkflowID = int.Parse(node.InnerText, System.Globalization.CultureInfo.InvariantCulture);
+            node = doc.DocumentElement.SelectSingleNode("QuoteTaskList");
+            if (node != null)
+                Tasks.LoadSerialization(node.OuterXml);
+            node = doc.DocumentElement.SelectSingleNode("QuoteWFLinkList");
+            if (node != null)
+                TaskLinks.LoadSerialization(node.OuterXml, Tasks);
+        }
+
+        protected override byte[] GetBinarySerialization(SerializationWriter writer, bool CalledFromParent)
+        {
+            writer.WriteOptimized(m_iBinarySerializeVersion);
+            writer.WriteOptimized(WorkflowID);
+            Tasks.GetBinarySerialization(writer);
+            TaskLinks.GetBinarySerialization(writer);
+            return SerializationWriter.ReturnData(writer, CalledFromParent);
+        }
+
+        protected override void LoadBinarySerialization(SerializationReader reader, bool CalledFromParent)
+        {
+            if (reader.ReadOptimizedInt16() != m_iBinarySerializeVersion)
+                throw new System.Exception(SerializationReader.GetVersionMismatchMessage());
+            WorkflowID = reader.ReadOptimizedInt32();
+            Tasks.Clear();
+            Tasks.LoadBinarySerialization(reader);
+            TaskLinks.Clear();
+            TaskLinks.LoadBinarySerialization(reader, Tasks);
+            if (!CalledFromParent)
+                reader.Close();
+        }
+    }
+}

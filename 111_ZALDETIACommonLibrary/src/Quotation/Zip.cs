@@ -1,0 +1,75 @@
+// Compresses the stored XML and data blobs (missing from the first commit): each is one entry of a zip archive
+// (DotNetZip). Text goes in as UTF-8 with its byte order mark; text without the mark is read in the default encoding.
+using System.IO;
+using System.Linq;
+using System.Text;
+using Ionic.Zip;
+
+namespace ZALDETIA.CommonLibrary
+{
+    public static class Zip
+    {
+        private const string EntryName = "data";
+
+        public static byte[] ZipData(string text)
+        {
+            return ZipData(Encoding.UTF8.GetPreamble().Concat(Encoding.UTF8.GetBytes(text)).ToArray());
+        }
+
+        public static byte[] ZipData(byte[] data)
+        {
+            using (ZipFile zip = new ZipFile())
+            using (MemoryStream ms = new MemoryStream())
+            {
+                zip.AddEntry(EntryName, data);
+                zip.Save(ms);
+                return ms.ToArray();
+            }
+        }
+
+        public static byte[] UnZipDataByte(byte[] data)
+        {
+            return UnZipDataByte(data, null);
+        }
+
+        public static string UnZipData(byte[] data)
+        {
+            return UnZipData(data, null);
+        }
+
+        /// <summary>
+        /// A null or empty array gives an empty string.
+        /// </summary>
+        public static string UnZipData(byte[] data, string password)
+        {
+            if (data == null || data.Length == 0)
+                return string.Empty;
+            using (StreamReader reader = new StreamReader(new MemoryStream(UnZipDataByte(data, password)), Encoding.Default, true))
+                return reader.ReadToEnd();
+        }
+
+        /// <summary>
+        /// Rewrites zipped UTF-8 text in the default encoding.
+        /// </summary>
+        public static byte[] GetDowngradedDefaultEncodingBinaryData(byte[] data)
+        {
+            return ZipData(Encoding.Default.GetBytes(UnZipData(data)));
+        }
+
+        private static byte[] UnZipDataByte(byte[] data, string password)
+        {
+            if (data == null || data.Length == 0)
+                return new byte[0];
+            using (ZipFile zip = ZipFile.Read(new MemoryStream(data)))
+            using (MemoryStream ms = new MemoryStream())
+            {
+                ZipEntry entry = zip.Entries.First();
+                if (password == null)
+                    entry.Extract(ms);
+                else
+                    entry.ExtractWithPassword(ms, password);
+                return ms.ToArray();
+            }
+        }
+    }
+}

@@ -1,0 +1,21 @@
+// WorkflowLinkList: missing from the first commit; written from its callers (QuoteWFLinkList derives from it, 121
+// fills one per workflow). The links of a workflow.
+using System;
+
+namespace ZALDETIA.CommonLibrary
+{
+    public class WorkflowLinkList : WELLERIABinarySerializationList<WorkflowLink>
+    {
+        private const short m_iBinarySerializeVersion = 1;
+
+        protected override short BinarySerializeVersion
+        {
+            get { return m_iBinarySerializeVersion; }
+        }
+
+        protected override Type ChildObjectType
+        {
+            get { return typeof(WorkflowLink); }
+        }
+    }
+}
