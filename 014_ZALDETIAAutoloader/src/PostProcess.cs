@@ -4,7 +4,6 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Data.Common;
-using WeltaRia;
 
 namespace ZALDETIA.Autoloader
 {
@@ -22,6 +21,11 @@ namespace ZALDETIA.Autoloader
         }
 
         public bool RunProcess(string databaseLocation, string sRowsUpdaterXmlFile, string sSchemaUpdaterXmlFile, int FirstVersionToApply, int LastVersionToApply, int SetNumber, ApplyingDBSchemaUpdateCallback ApplyingDBSchemaUpdateCallback)
+        {
+            return RunProcess(databaseLocation, sRowsUpdaterXmlFile, sSchemaUpdaterXmlFile, FirstVersionToApply, LastVersionToApply, SetNumber, ApplyingDBSchemaUpdateCallback, null);
+        }
+
+        public bool RunProcess(string databaseLocation, string sRowsUpdaterXmlFile, string sSchemaUpdaterXmlFile, int FirstVersionToApply, int LastVersionToApply, int SetNumber, ApplyingDBSchemaUpdateCallback ApplyingDBSchemaUpdateCallback, string Password)
         {
             bool bRetVal = false;
             m_sDatabaseLocation = databaseLocation;
@@ -59,7 +63,7 @@ namespace ZALDETIA.Autoloader
                         bRetVal = DBSchemaUpdaterStatic.FindDatabaseVersion(sSchemaUpdaterXmlFile, iVer, SetNumber);
                         if (bRetVal)
                         {
-                            bRetVal = oDBSchemaUpdater.UpdateDatabaseSchema(iVer, SetNumber);
+                            bRetVal = oDBSchemaUpdater.UpdateDatabaseSchema(iVer, SetNumber, Password);
                             if (bRetVal == false)
                             {
                                 sErrPart = "Failed to apply schema update " + SetNumber + "-" + iVer;
@@ -75,7 +79,7 @@ namespace ZALDETIA.Autoloader
                         if (bRetVal == false)
                         {
                             CloseConnection();
-                            throw new ZALDETIA.Exception.SolvaLin(sErrPart, "PostProcess.RunProcess");
+                            throw new ZALDETIA.AutoloaderException.SolvaLin(sErrPart, "PostProcess.RunProcess");
                         }
                     }
                     // When FirstVersionToApply is greater than LastVersionToApply the loop never
@@ -152,7 +156,7 @@ namespace ZALDETIA.Autoloader
                 bRetVal &= DBRowsUpdater.UpdateDatabaseRows2(oConnection, oTransaction, rootDirectory, databaseLocation, sXmlFile);
                 if (!bRetVal)
                 {
-                    throw new ZALDETIA.Exception.SolvaLin("Fatal Database error!", "PostProcess.RunProcess");
+                    throw new ZALDETIA.AutoloaderException.SolvaLin("Fatal Database error!", "PostProcess.RunProcess");
                 }
             }
             return bRetVal;
@@ -173,7 +177,7 @@ namespace ZALDETIA.Autoloader
                 bRetVal &= DBRowsUpdater.UpdateDatabaseRows(oConnection, oTransaction, sXmlFile, rootDirectory, databaseLocation);
                 if (!bRetVal)
                 {
-                    throw new ZALDETIA.Exception.SolvaLin("Fatal Database error!", "PostProcess.RunProcess");
+                    throw new ZALDETIA.AutoloaderException.SolvaLin("Fatal Database error!", "PostProcess.RunProcess");
                 }
             }
             return bRetVal;
@@ -193,7 +197,7 @@ namespace ZALDETIA.Autoloader
 			{
 				string sErrText   = "Empty connection string.";
 				string sErrSource = "PostProcess-OpenConnection" ;
-				throw new ZALDETIA.Exception.SolvaLin(sErrText, sErrSource);
+				throw new ZALDETIA.AutoloaderException.SolvaLin(sErrText, sErrSource);
 			}
         }
 
