@@ -212,8 +212,8 @@ namespace ZALDETIA.AutoloaderLib
         public bool ProcessPKDeletes { get { return m_bProcessPKDeletes; } }
         public bool SkipPKUpdateForMP { get { return m_SkipPKupdateForMP; } }
         public bool UseProfileFolderForTempDir { get { return m_UseProfileFolderForTempDir; } }
-        public int[] UserBrands { get { return m_iUserBrands; } }
-        public bool UserHasAccessToAllBrands { get { return m_bUserHasAccessToAllBrands; } }
+        public int[] UserBrands { get { return m_iUserBrands; } set { m_iUserBrands = value; } }
+        public bool UserHasAccessToAllBrands { get { return m_bUserHasAccessToAllBrands; } set { m_bUserHasAccessToAllBrands = value; } }
 
         #endregion
 

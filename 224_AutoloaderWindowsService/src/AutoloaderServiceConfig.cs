@@ -41,7 +41,7 @@ namespace AutoloaderWindowsService
             // Taken from the assembly location, not the working directory, because a service does
             // not start in its own folder.
             string sDir = this.GetType().Assembly.Location;
-            sDir = sDir.Substring(0, sDir.LastIndexOf(@"\"));
+            sDir = sDir.Substring(0, sDir.LastIndexOfAny(new char[] { '\\', '/' }));
 
             string sFile = sDir + CONFIGFILENAME;
 

@@ -24,6 +24,8 @@ namespace AutoloaderWindowsService
 
             ThreadStart oStart = new ThreadStart(this.AutoloadLoop);
             Thread oThread = new Thread(oStart);
+            // The waiting thread must not keep the process alive once the service is stopped.
+            oThread.IsBackground = true;
 
             oThread.Start();
         }
@@ -56,9 +58,9 @@ namespace AutoloaderWindowsService
             ProcessStartInfo oStart = new ProcessStartInfo(m_oConfig.AutoloaderPath, sArgs);
 
             oStart.UseShellExecute = false;
-            // The path must contain a backslash, otherwise LastIndexOf returns -1 and Substring
-            // throws.
-            oStart.WorkingDirectory = m_oConfig.AutoloaderPath.Substring(0, m_oConfig.AutoloaderPath.LastIndexOf(@"\"));
+            // The path must contain a directory separator, otherwise LastIndexOfAny returns -1 and
+            // Substring throws.
+            oStart.WorkingDirectory = m_oConfig.AutoloaderPath.Substring(0, m_oConfig.AutoloaderPath.LastIndexOfAny(new char[] { '\\', '/' }));
 
             Process.Start(oStart);
 

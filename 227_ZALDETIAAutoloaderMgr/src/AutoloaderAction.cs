@@ -1,4 +1,3 @@
-using ZALDETIA.LocalDataAccess;
 
 namespace ZALDETIA.AutoloaderMgr
 {

@@ -12,7 +12,6 @@ using System.Collections.Generic;
 using System.Data.OleDb;
 using System.Globalization;
 using System.Text;
-using ZALDETIA.Autoloader.Trace;
 using System.Data.SQLite;
 using ZALDETIA.AutoloaderLib.Resources;
 using ZALDETIA.AutoloaderLib.Shared;

@@ -797,7 +797,7 @@ namespace ZALDETIA.Autoloader
 			return deleteFilesList.ToArray();
 		}
 
-        private static object RunDelegateOnThreadedUI(AutoloaderStatus threadedDialog, Delegate inputDelegate, object[] options)
+        private static object RunDelegateOnThreadedUI(AutoloaderStatus threadedDialog, Delegate inputDelegate, params object[] options)
         {
             return AutoloaderStatus.RunDelegateOnThreadedUI(threadedDialog, inputDelegate, options);
 		}

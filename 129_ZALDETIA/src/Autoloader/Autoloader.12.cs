@@ -310,7 +310,7 @@ namespace ZALDETIA.Autoloader
         private static void UpdateDotNetVersion(DotNetVersionData VersionData, string ImageDirectory, ZALDETIA.AutoloaderLib.AutoloaderLib autoloaderLib)
         {
             //Use ImageDirectory parm to convert relative application icon path into a fully qualified path
-            autoloaderLib.UpdateDotNetVersion(VersionData.TargetVersion, ImageDirectory + "\\" + autoloaderLib.ApplicationIcon);
+            autoloaderLib.UpdateDotNetVersion(VersionData.TargetVersion, ImageDirectory + "\\" + autoloaderLib.BrandingConfiguration.ApplicationIcon);
         }
 
         private class FileInfoToDelete

@@ -11,6 +11,7 @@ using System.Windows.Forms;
 
 using ZALDETIA.AutoloaderLib;
 using ZALDETIA.AutoloaderLib.Credentials;
+using UserInfo = ZALDETIA.AutoloaderLib.Credentials.UserInfo;
 using ZALDETIA.AutoloaderLib.Shared;
 using ZALDETIA.AutoloaderLib.Versioning;
 
@@ -18,8 +19,7 @@ using ZALDETIA.AutoloaderLib.Versioning;
 
 namespace ZALDETIA.Autoloader
 {
-    [SupportIPCCredentials]
-    public class Autoloader
+    public partial class Autoloader
     {
         #region Static Main
 
@@ -187,10 +187,8 @@ namespace ZALDETIA.Autoloader
                     }
                 }
 
-                // Root directory is the folder holding this executable, found by cutting the path
-                // at the last backslash.
-                string strApplicationRootDir = Assembly.GetExecutingAssembly().Location.Substring( 0,
-                Assembly.GetExecutingAssembly().Location.LastIndexOf('\\'));
+                // Root directory is the folder holding this executable.
+                string strApplicationRootDir = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
 
                 string strCultureLogData = string.Empty;
 
@@ -266,9 +264,9 @@ namespace ZALDETIA.Autoloader
 
                 //ensure if there is no post updated launch application specified on the command line, 
                 //it is taken from the config file
-                if( string.IsNullOrEmpty(sAutoloadApp) && !string.IsNullOrEmpty(oLoader.oAutoloaderLib.System_To_Launch_After_Running) )
+                if( string.IsNullOrEmpty(sAutoloadApp) && !string.IsNullOrEmpty(oLoader.oAutoloaderLib.SystemToLaunchAfterRunning) )
                 {
-                    sAutoloadApp = oLoader.oAutoloaderLib.System_To_Launch_After_Running;
+                    sAutoloadApp = oLoader.oAutoloaderLib.SystemToLaunchAfterRunning;
                 }
 
                 oLoader.IsSilentMode = bCommandLineMode;
@@ -428,7 +426,7 @@ namespace ZALDETIA.Autoloader
                                     return 4;
                                 }
                             }
-                            oLoader.oAutoloaderLib.Session_ID = oLoader.SessionID;
+                            oLoader.oAutoloaderLib.SessionID = oLoader.SessionID;
                         }
                         // After a dialog login, the credentials entered by the user replace the
                         // argument values and are passed on to the launched app and the updater.
@@ -553,7 +551,7 @@ namespace ZALDETIA.Autoloader
                     oLoader.oAutoloaderLib.User_ID = oLoader.UserID.ToString();
                     oLoader.oAutoloaderLib.MachineID = oLoader.m_gMachineID.ToString();
 
-                    bool SkipAutoloaderEnabled = (oLoader.oAutoloaderLib.Skip_Autoloader || 
+                    bool SkipAutoloaderEnabled = (oLoader.oAutoloaderLib.SkipAutoloader || 
                                                  oLoader.RunningFromService || 
                                                  oLoader.SkipAutoloaderUpdates);
 
@@ -740,7 +738,7 @@ namespace ZALDETIA.Autoloader
                         Guid performanceDataInstallGuid = new Guid();
                         List<string> performanceDataComputersProcessed = null;
                         ProcessPerformanceData(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location),
-                        oLoader.oAutoloaderLib.PerformanceDataURL, oLoader.oAutoloaderLib.ApplicationName,
+                        oLoader.oAutoloaderLib.PerformanceDataURL, oLoader.oAutoloaderLib.BrandingConfiguration.ApplicationName,
                         out sProcessPerformanceDataFail, out performanceDataRecordsProcessed,
                         out performanceDataInstallGuid, out performanceDataComputersProcessed);
                         oLoader.oAutoloaderLib.PostMessageToLogFile("Performance Data InstallGuid: " +
@@ -845,8 +843,8 @@ namespace ZALDETIA.Autoloader
                         oLoader.m_gMachineID = new Guid(oLoader.oAutoloaderLib.MachineID);
                     }
 
-                    oLoader.UpdateServer = oLoader.oAutoloaderLib.Remote_Server1 + oLoader.oAutoloaderLib.Autoloader_Service;
-                    oLoader.AuthenticateServer = oLoader.oAutoloaderLib.Remote_Server1 + oLoader.oAutoloaderLib.Secure_Service;
+                    oLoader.UpdateServer = oLoader.oAutoloaderLib.RemoteServer1 + oLoader.oAutoloaderLib.AutoloaderService;
+                    oLoader.AuthenticateServer = oLoader.oAutoloaderLib.RemoteServer1 + oLoader.oAutoloaderLib.SecureService;
 
                     if( oStatus.Canceled )
                     {

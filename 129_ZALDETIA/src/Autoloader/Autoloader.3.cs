@@ -13,6 +13,7 @@ using System.Threading;
 using System.Xml;
 using ZALDETIA.AutoloaderLib;
 using ZALDETIA.AutoloaderLib.Credentials;
+using UserInfo = ZALDETIA.AutoloaderLib.Credentials.UserInfo;
 using ZALDETIA.AutoloaderLib.Resources;
 using System.Linq;
 using System.Text;
@@ -196,7 +197,7 @@ namespace ZALDETIA.Autoloader
                     fenmeroStruct.AdditionalParamaters.Add("AutoloaderProcess");
                     if (SkipAutoloader)
                         fenmeroStruct.AdditionalParamaters.Add("SkipAutoloader");
-                    if (QuotingAppUI != QuotingApplicationUI.None)
+                    if (QuotingAppUI != QuotingApplicationUI.Unspecified)
                         fenmeroStruct.AdditionalParamaters.Add(QuotingAppUI == QuotingApplicationUI.CenterPoint ? "runcenterpoint" : "runtouchquote");
                     break;
                 case CALNOVIO:
@@ -238,7 +239,7 @@ namespace ZALDETIA.Autoloader
             }
             
             // Only cases that set a TargetApp reach FENMEROProcess.Launch.
-            if (fenmeroStruct.TargetApp != FENMEROProcess.Application.None)
+            if (fenmeroStruct.TargetApp != FENMEROProcess.Application.NotSet)
             {
                 //Call the FENMEROProcessMgt method which will start the autoloader to launch this new CenterPoint process in a separate thread
                 FENMEROProcess.Launch(fenmeroStruct);
@@ -365,7 +366,7 @@ namespace ZALDETIA.Autoloader
                 fenmeroStruct.AdditionalParamaters.Add(VendorMode ? "vendormode" : MakeArgumentStringValid(String.Empty));
                 fenmeroStruct.AdditionalParamaters.Add("1");
 
-                if (QuotingAppUI != QuotingApplicationUI.None)
+                if (QuotingAppUI != QuotingApplicationUI.Unspecified)
                     fenmeroStruct.AdditionalParamaters.Add(QuotingAppUI == QuotingApplicationUI.CenterPoint ? "runcenterpoint" : "runtouchquote");
             }
 

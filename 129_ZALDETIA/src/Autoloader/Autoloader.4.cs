@@ -69,7 +69,7 @@ namespace ZALDETIA.Autoloader
                 // A second pass runs only when all three hold: the user did not cancel, the first
                 // pass left no exception text, and at least one skipped process is restartable.
                 // Non-restartable skips stay as failures.
-                if (!bCanceled && String.IsNullOrEmpty(strLogMessage) && oAllSkippedForRestartProcesses.Any(obj=>obj.IsRestartable()) )
+                if (!bCanceled && String.IsNullOrEmpty(strLogMessage) && oAllSkippedForRestartProcesses.Any(obj=>ProcessTypeStatic.IsRestartable(obj)) )
                 {
                     
                     // The second pass gets the first pass's skipped set as its input. Its out set
@@ -243,8 +243,8 @@ namespace ZALDETIA.Autoloader
                 // Outside BaseCamp, silent mode means a scheduled task, otherwise an interactive
                 // run.
                 AutoloaderBaseCampMetricType oMode = m_bRunFromBaseCamp ? 
-                    (m_bRunningFromService ? AutoloaderBaseCampMetricType.RunFromBaseCampScheduledTaskExecutable : AutoloaderBaseCampMetricType.RunFromBaseCampExecutable)
-                    : (IsSilentMode ? AutoloaderBaseCampMetricType.RunFromScheduledTaskExecutable : AutoloaderBaseCampMetricType.RunFromInteractiveExecutable);
+                    (m_bRunningFromService ? AutoloaderBaseCampMetricType.BaseCampService : AutoloaderBaseCampMetricType.BaseCampSilent)
+                    : (IsSilentMode ? AutoloaderBaseCampMetricType.SilentMode : AutoloaderBaseCampMetricType.UIMode);
 
                 // Metric subtypes are encoded as an offset plus an enum value. The Run offset plus
                 // the mode identifies how this run was launched, and it is recorded on every run,

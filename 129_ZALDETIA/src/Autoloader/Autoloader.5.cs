@@ -6,21 +6,12 @@ using System.Collections;
 using System.Data.Common;
 using System.Diagnostics;
 using ZALDETIA.AutoloaderLib;
-using ZALDETIA.AutoloaderLib.Service;
-using ZALDETIA.AutoloaderLib.Compression;
-using ZALDETIA.AutoloaderLib.UpdateApplier;
-using ZALDETIA.AutoloaderLib.ServerComm;
-using ZALDETIA.AutoloaderLib.ServiceInstaller;
 using ADODB;
 using Ionic.Zip;
 using System.ServiceProcess;
-using ZALDETIA.AutoloaderLib.UpdateApplier.BinaryUpdates;
 using ZALDETIA.AutoloaderException;
-using BinaryDiff;
 using ZALDETIA.AutoloaderLib.Shared;
-using ZALDETIA.AutoloaderLib.RemoteDesktop;
 using System.DirectoryServices;
-using ZALDETIA.AutoloaderLib.UpdateApplier.ModernBinary;
 
 namespace ZALDETIA.Autoloader
 {
@@ -103,7 +94,7 @@ namespace ZALDETIA.Autoloader
             {
                 oAutoloaderLib.PostMessageToLogFile(localDB + " does not exist. It will be copied from BlankPKVendorClient.mdb.", "Autoloader.UpdateCenterpointDB", false);
             
-                if (!AutoloaderLib.CreateNonCenterpointDB(localDB, oAutoloaderLib, versionSets, ref m_lAutoloaderUpdateRecords, ref logMessage, ref excpt, ref bDBWithCustomSchemaCreated)){
+                if (!AutoloaderLib.AutoloaderLib.CreateNonCenterpointDB(localDB, oAutoloaderLib, versionSets, ref m_lAutoloaderUpdateRecords, ref logMessage, ref excpt, ref bDBWithCustomSchemaCreated)){
                     return false;               // done - don't continue trying to update the db    
                 }
             }

@@ -27,8 +27,8 @@ namespace ZALDETIA.Autoloader
 			bool flag = true;
 			bool flag2 = true;
 			PostProcess postProcess = null;
-			this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetFileType, Resources.SQLToAccess);
-			this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus, Resources.UpdateSQLToAccessDatabases);
+			RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetFileType, Resources.SQLToAccess);
+			RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus, Resources.UpdateSQLToAccessDatabases);
 			bool flag3 = false;
 			string text = this.RootDirectory + "\\AutoloaderManifest.xml";
 			bool result;
@@ -79,13 +79,13 @@ namespace ZALDETIA.Autoloader
 									// The overall result is not set to false here.
 									continue;
 								}
-								this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetFileName, dBStruct.DBName);
+								RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetFileName, dBStruct.DBName);
 								// A full download is used when the server asks for one, or when a
 								// database that is not cache-only has no local file yet.
 								if (dBStruct.DownloadNewDB || (!dBStruct.ForCachePopulation && !File.Exists(this.RootDirectory + dBStruct.DBPath)))
 								{
 									this.oAutoloaderLib.PostMessageToLogFile("Attempting a full download for " + dBStruct.DBName + " version: " + dBStruct.DBVersion, "Autoloader.UpdateSqlToAccess", false);
-									this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus, Resources.ConnectingToTheServer);
+									RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus, Resources.ConnectingToTheServer);
 									flag3 = this.GetSqlToAccessMdb(ThreadHelper, dBStruct.DBPath, string.Empty, dBStruct.DBName, string.Empty, dBStruct.DBVersion, Guid.Empty, IsInternalUser, flag2, flag4, out downloadSources) == AutoloaderReturnCode.Success;
 									flag &= flag3;
 									// Sub-table downloads follow only for users who are not
@@ -101,7 +101,7 @@ namespace ZALDETIA.Autoloader
 											"]"
 										}), "Autoloader.UpdateSqlToAccess", false);
 										flag &= this.UpdateSqlToAccessSubTables(ThreadHelper, dBStruct, IsInternalUser, true, flag4);
-										this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateTotalProgressBar, null);
+										RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateTotalProgressBar, null);
 										if (flag)
 										{
 											this.oAutoloaderLib.UpdateLocalCenterpointSQLToAccessPassword(dBStruct);
@@ -153,7 +153,7 @@ namespace ZALDETIA.Autoloader
 									// a failed fallback download. It decides whether the manifest
 									// entry for this database is updated.
 									flag3 = true;
-									this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus, Resources.UpdateSQLToAccessDatabases);
+									RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus, Resources.UpdateSQLToAccessDatabases);
 									if (!this.RunningFromService && !this.oAutoloaderLib.SQLToAccessPasswordMatchesLocalCenterpoint(dBStruct))
 									{
 										this.oAutoloaderLib.UpdateLocalCenterpointSQLToAccessPassword(dBStruct);
@@ -325,7 +325,7 @@ namespace ZALDETIA.Autoloader
 													{
 														flag3 = this.UpdateSqlToAccessSubTables(ThreadHelper, dBStruct, IsInternalUser, true, flag4);
 														flag &= flag3;
-														this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateTotalProgressBar, null);
+														RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateTotalProgressBar, null);
 														if (flag3)
 														{
 															this.oAutoloaderLib.PostMessageToLogFile(string.Concat(new string[]
@@ -379,7 +379,7 @@ namespace ZALDETIA.Autoloader
 									if (flag3)
 									{
 										this.oAutoloaderLib.UpdateLocalCenterpointSQLToAccessPassword(dBStruct);
-										this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateTotalProgressBar, null);
+										RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateTotalProgressBar, null);
 										this.UpdateSqlToAccessManifest(dBStruct.DBName, text);
 									}
 									else
@@ -418,7 +418,7 @@ namespace ZALDETIA.Autoloader
 					// The top-level manifest node is advanced only when every database succeeded.
 					if (flag)
 					{
-						this.UpdateManifestNode(Shared.NodeTypes.SqlToAccessDatabases);
+						this.UpdateManifestNode(AutoloaderLib.Shared.NodeTypes.SqlToAccessDatabases);
 					}
 				}
 				catch (SolvaLin ex4)
@@ -476,7 +476,7 @@ namespace ZALDETIA.Autoloader
 					}
 					if (dBTable.GUID != Guid.Empty)
 					{
-						this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus, string.Format(Resources.GettingSubTableRecords, dBTable.TableName));
+						RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus, string.Format(Resources.GettingSubTableRecords, dBTable.TableName));
 						string text2 = db.DBPath + "\\" + dBTable.TableName + "_" + dBTable.GUID + ".mdb";
 						string text3 = "\\" + dBTable.TableName + "_" + dBTable.GUID + ".mdb";
 						DownloadSources downloadSources = DownloadSources.None;
@@ -490,7 +490,7 @@ namespace ZALDETIA.Autoloader
 							{
 								fileInfo.Delete();
 							}
-							this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateTotalProgressBar, null);
+							RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateTotalProgressBar, null);
 							this.oAutoloaderLib.PostMessageToLogFile(string.Concat(new string[]
 							{
 								"Successful download records for ",
@@ -577,7 +577,7 @@ namespace ZALDETIA.Autoloader
 					}), "Autoloader.UpdateSqlToAccessSubTables", false);
 					if (dBTable.GUID != Guid.Empty)
 					{
-						this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus, string.Format(Resources.GettingSubTableRecords, dBTable.TableName));
+						RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus, string.Format(Resources.GettingSubTableRecords, dBTable.TableName));
 						string mdbFile = "\\" + dBTable.TableName + "_" + dBTable.GUID + ((dataProviderType == DataProviderType.SQLite) ? ".db3" : ".mdb");
 						string aclDBLocation = db.DBPath + mdbFile;
 						DownloadSources downloadSources = DownloadSources.None;
@@ -592,7 +592,7 @@ namespace ZALDETIA.Autoloader
 							{
 								fileInfo.Delete();
 							}
-							this.RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateTotalProgressBar, null);
+							RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateTotalProgressBar, null);
 							this.oAutoloaderLib.PostMessageToLogFile(string.Concat(new string[]
 							{
 								"Successful download records for ",

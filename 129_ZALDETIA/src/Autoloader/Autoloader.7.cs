@@ -13,25 +13,18 @@ using ADOX;
 using Ionic.Zip;
 using System.Linq;
 using System.Globalization;
-using BinaryDiff;
 using System.Data.Common;
 using System.Collections.Generic;
 using ZALDETIA.AutoloaderLib.SharedCenterPoint;
 using System.Data.SQLite;
 using System.Security.Cryptography;
 using System.ServiceModel;
-using ZALDETIA.AutoloaderLib.IPC.Common;
-using ZALDETIA.AutoloaderLib.IPC.Configurator;
 using System.Management;
 using System.Runtime.ConstrainedExecution;
 using System.Runtime.InteropServices;
-using ZALDETIA.AutoloaderLoginControl;
-using ZALDETIAUpdateAgent.Users;
 using ZALDETIA.AutoloaderLib;
-using ZALDETIA.CachingLib;
 using ZALDETIA.AutoloaderLib.Resources;
 using ZALDETIA.AutoloaderLib.Shared;
-using ZALDETIA.AutoloaderLib.Shared.Update_Services;
 
 namespace ZALDETIA.Autoloader
 {

@@ -495,7 +495,7 @@ namespace ZALDETIA.Autoloader
 
                     // The global cache is used only for external users, and only when its server
                     // settings are valid.
-                    if (AllowGlobalCache && oAutoloaderLib.GlobalDataCacheServerInfo.IsValid() && !(oAutoloaderLib.IsInternalUser))
+                    if (AllowGlobalCache && oAutoloaderLib.GlobalDataCacheServerInfo.IsValid(false) && !(oAutoloaderLib.IsInternalUser))
                     {
                         bUseCachedGlobalFile = oAutoloaderLib.IsGlobalDataCacheValid(sTempCacheFilePath, iEndChunk, Version);
                         if (bUseCachedGlobalFile)
@@ -896,7 +896,7 @@ namespace ZALDETIA.Autoloader
                         }
                     }
 
-                    if (AllowGlobalDataCache && oAutoloaderLib.GlobalDataCacheServerInfo.IsValid() && !(oAutoloaderLib.IsInternalUser))
+                    if (AllowGlobalDataCache && oAutoloaderLib.GlobalDataCacheServerInfo.IsValid(false) && !(oAutoloaderLib.IsInternalUser))
                     {
                         bUseCachedGlobalFile = oAutoloaderLib.IsGlobalDataCacheValid(fileName, iEndChunk, version);
                         //this check is here to handle the following condition:

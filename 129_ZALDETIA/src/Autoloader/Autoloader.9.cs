@@ -7,15 +7,12 @@ using System.ServiceModel.Channels;
 using System.Xml;
 
 using ZALDETIA.AutoloaderLib;
-using ZALDETIA.Remoting;
-using ZALDETIA.AutoloaderLib.Performance;
 using System.Threading;
 using ADOX;
 using System.Data.OleDb;
 using ADODB;
 using System.ServiceProcess;
 using System.Data.SqlServerCe;
-using BD = BinaryDiff;
 using System.Management;
 using System.Web;
 using System.Windows.Forms;
@@ -109,16 +106,16 @@ namespace ZALDETIA.Autoloader
                                 //Setup UI
                                 if (cachedPK.BrandVersionInfo.BrandID > 0)
                                 {
-                                    UI_Message = String.Format(Resources.Strings.CopyingPKFilesFromCacheBranded, cachedPK.BrandVersionInfo.BrandName);
+                                    UI_Message = String.Format(AutoloaderLib.Resources.Strings.CopyingPKFilesFromCacheBranded, cachedPK.BrandVersionInfo.BrandName);
                                 }
                                 else
                                 {
-                                    UI_Message = Resources.Strings.CopyingPKFilesFromCache;
+                                    UI_Message = AutoloaderLib.Resources.Strings.CopyingPKFilesFromCache;
                                 }
                                 RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetFileType, "--");
                                 RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetFileName, "--");
                                 RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus, UI_Message);
-                                RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetEstTimeLeft, Resources.Strings.Copying);
+                                RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetEstTimeLeft, AutoloaderLib.Resources.Strings.Copying);
 
                                 //Get Lock
                                 string readLock = String.Empty;
@@ -403,18 +400,18 @@ namespace ZALDETIA.Autoloader
                         sPatchFileName += "\\" + brandVersion.BrandName;
                         sPatchPath += "\\" + brandVersion.BrandName;
 
-                        sStatusMessage = String.Format(Resources.Strings.PatchingThePKFilesBranded, brandVersion.BrandName);
+                        sStatusMessage = String.Format(AutoloaderLib.Resources.Strings.PatchingThePKFilesBranded, brandVersion.BrandName);
                     }
                     else
                     {
-                        sStatusMessage = Resources.Strings.PatchingThePKFiles;
+                        sStatusMessage = AutoloaderLib.Resources.Strings.PatchingThePKFiles;
                     }
 
                     //Begin setup UI
                     RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetFileType, "--");
                     RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetFileName, "--");
                     RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus, sStatusMessage);
-                    RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetEstTimeLeft, Resources.Strings.Patching);
+                    RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDSetEstTimeLeft, AutoloaderLib.Resources.Strings.Patching);
 
 
                     //Fire off brand patching
@@ -536,7 +533,7 @@ namespace ZALDETIA.Autoloader
                                             ref List<string> cacheValidationErrors, 
                                             ref DownloadSources downloadSource)
         {
-            RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus, Resources.Strings.Downloading);
+            RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus, AutoloaderLib.Resources.Strings.Downloading);
             bool bResult = false;
             bool canWriteToCache = false;
             bool canUse = false;
@@ -602,7 +599,7 @@ namespace ZALDETIA.Autoloader
                     validGlobalCacheResponse = oAutoloaderLib.IsGlobalDataCacheValid(downloadPath + "\\" + fileList.Version.ToString(), fileList.Count, fileList.Version.ToString());
                     if (validGlobalCacheResponse && !oAutoloaderLib.DataCacheEnabled)
                     {
-                        RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus, Resources.Strings.DownloadingFromGlobalCache);
+                        RunDelegateOnThreadedUI(ThreadHelper.oThreadedUI, ThreadHelper.oDUpdateStatus, AutoloaderLib.Resources.Strings.DownloadingFromGlobalCache);
                     }
                 }
 
@@ -668,15 +665,15 @@ namespace ZALDETIA.Autoloader
                     // mode first shows a message box.
                     if (resultCode == AutoloaderReturnCode.ServerUpdating)
                     {
-                        m_sAutoloaderErrorMessage = Resources.Strings.AutoloaderDisabledMessage;
-                        oAutoloaderLib.PostMessageToLogFile(Resources.Strings.AutoloaderDisabledMessage, "Autoloader.GetFileChunkedNZipped", false);
+                        m_sAutoloaderErrorMessage = AutoloaderLib.Resources.Strings.AutoloaderDisabledMessage;
+                        oAutoloaderLib.PostMessageToLogFile(AutoloaderLib.Resources.Strings.AutoloaderDisabledMessage, "Autoloader.GetFileChunkedNZipped", false);
                         if (IsSilentMode)
                         {
                             m_oALThreadHelper.oThreadedUI.CancelAutoloader(AutoloaderBaseCampCancelType.AutoCancel);
                         }
                         else
                         {
-                            MessageBox.Show(Resources.Strings.AutoloaderDisabledMessage, "Autoloader", MessageBoxButtons.OK, MessageBoxIcon.None);
+                            MessageBox.Show(AutoloaderLib.Resources.Strings.AutoloaderDisabledMessage, "Autoloader", MessageBoxButtons.OK, MessageBoxIcon.None);
                             RunDelegateOnThreadedUI(m_oALThreadHelper.oThreadedUI, m_oALThreadHelper.oDCancelAutoloader, new object[] { AutoloaderBaseCampCancelType.AutoCancel });
                         }
 

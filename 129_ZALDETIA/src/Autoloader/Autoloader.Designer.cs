@@ -91,8 +91,8 @@ namespace ZALDETIA.Autoloader
                 // Processing the XML files                           
                 ProcessManifest();
                 //Update the proxy server because configurator id could change if user chooses a new configurator
-                oAutoloaderLib.Update_Server = UpdateServer;
-                oAutoloaderLib.Configurator_ID = ConfiguratorID;
+                oAutoloaderLib.UpdateServer = UpdateServer;
+                oAutoloaderLib.ConfiguratorID = ConfiguratorID;
 
                 //Load datacache settings
                 oAutoloaderLib.LoadDataCacheOptions(UserID, m_gMachineID, RunningFromService);
@@ -158,7 +158,7 @@ namespace ZALDETIA.Autoloader
                 // Centerpoint Database Task
                 if (blnAllComponents || ComponentsToRun.Contains(ProcessType.CenterPointDB))
                 {
-                    UpdateServer = oAutoloaderLib.Remote_Server1 + oAutoloaderLib.Autoloader_Service;
+                    UpdateServer = oAutoloaderLib.RemoteServer1 + oAutoloaderLib.AutoloaderService;
 
                     if (this.IsConvertCenterpointDB && !this.RunningFromService)
                     {
@@ -401,23 +401,23 @@ namespace ZALDETIA.Autoloader
                                                 ZALDETIA.AutoloaderLib.DBFactory.GetDataProviderType(centerpointDatName);
                                             if (oPKClientServerDBDataProvider == DataProviderType.SQLCE)
                                             {
-                                                this.RunDelegateOnThreadedUI(
+                                                RunDelegateOnThreadedUI(
                                                     this.m_oALThreadHelper.oThreadedUI,
                                                     this.m_oALThreadHelper.oDDisableCancelBtn,
                                                     null);
-                                                this.RunDelegateOnThreadedUI(
+                                                RunDelegateOnThreadedUI(
                                                     this.m_oALThreadHelper.oThreadedUI,
                                                     this.m_oALThreadHelper.oDUpdateStatus,
                                                     ZALDETIA.AutoloaderLib.Resources.Strings.CompactingLocalDatabase
                                                     );
-                                                this.RunDelegateOnThreadedUI(
+                                                RunDelegateOnThreadedUI(
                                                     this.m_oALThreadHelper.oThreadedUI,
                                                     this.m_oALThreadHelper.oDSetFileName,
                                                     centerpointDatName);
-                                                this.RunDelegateOnThreadedUI(
+                                                RunDelegateOnThreadedUI(
                                                     this.m_oALThreadHelper.oThreadedUI,
                                                     this.m_oALThreadHelper.oDSetFileType, @"--");
-                                                this.RunDelegateOnThreadedUI(
+                                                RunDelegateOnThreadedUI(
                                                     this.m_oALThreadHelper.oThreadedUI,
                                                     this.m_oALThreadHelper.oDSetEstTimeLeft,
                                                     ZALDETIA.AutoloaderLib.Resources.Strings.Compacting
@@ -429,7 +429,7 @@ namespace ZALDETIA.Autoloader
                                                     out sLogMessage);
                                                 oAutoloaderLib.PostMessageToLogFile(
                                                     sLogMessage, "Autoloader.PerformUpdatePass");
-                                                this.RunDelegateOnThreadedUI(
+                                                RunDelegateOnThreadedUI(
                                                     this.m_oALThreadHelper.oThreadedUI,
                                                     this.m_oALThreadHelper.oDEnableCancelBtn,
                                                     null);

@@ -74,7 +74,7 @@ namespace ZALDETIA.Autoloader
             // duplicates across the two lists are processed twice.
             foreach (var transformationPKInfo in cachedBrandVersions)
             {
-                if (transformationPKInfo.ConfiguratorType != default(GoverningConfiguratorTypes))
+                if (transformationPKInfo.ConfiguratorType != 0) // 0: the default configurator type
                     continue;
 
                 if (transformationPKInfo.IsTransformationRelease == true)
@@ -525,7 +525,7 @@ namespace ZALDETIA.Autoloader
                 // The global data cache is consulted only when this step is still on course, its
                 // server info is valid and the user is not internal.
                 if (bSuccess
-                    && oAutoloaderLib.GlobalDataCacheServerInfo.IsValid()
+                    && oAutoloaderLib.GlobalDataCacheServerInfo.IsValid(false)
                     && !oAutoloaderLib.IsInternalUser)
                 {
                     bGetFromGlobalDataCache = oAutoloaderLib.IsGlobalDataCacheValid(filePath, Chunks, fsFile.Version.ToString());
@@ -805,7 +805,7 @@ namespace ZALDETIA.Autoloader
                 // failure is only a warning.
                 if (File.Exists(RootDirectory + fsFile.BasePath + "\\" + m_sDeletedXML))
                 {
-                    List<string> alFilesToDelete = GetFilesToDelete(RootDirectory + fsFile.BasePath, m_sDeletedXML);
+                    List<string> alFilesToDelete = new List<string>(GetFilesToDelete(RootDirectory + fsFile.BasePath, m_sDeletedXML));
 
                     foreach (string sFileToDelete in alFilesToDelete)
                     {

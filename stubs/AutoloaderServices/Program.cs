@@ -1,0 +1,167 @@
+// Stand-in for the update web services (SecureServices.asmx, AutoloaderServices.asmx) that the Autoloader and its
+// library call: a SOAP 1.1 responder on a local address that answers from the files of a server folder.
+//   mono AutoloaderServices.exe http://127.0.0.1:8731/ SERVERFOLDER
+// Served: IsAlive, InitializeVersioning, AuthenticateUserSimple, IsLoggedInRemotely, GetRequiredDotNetVersions,
+// CanAutoloaderDownload, GetServerManifestForUser, GetListOfAutoloaderFilesWithVersions, GetApplicationName. SERVERFOLDER/users.txt: one "name password" a line; DotNetVersions.xml (optional): the .NET
+// versions the server requires; release/: the files of the current release; autoloaderfiles.txt (optional): those of
+// them that make up the Autoloader, one a line; a file named "updating" there: the server is being updated and allows no downloads.
+// Each request is logged to stdout; a method it does not serve gets a SOAP fault.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Security.Cryptography;
+using System.Text;
+using System.Xml.Linq;
+
+namespace AutoloaderServices
+{
+    public static class Program
+    {
+        private static readonly XNamespace Soap = "http://schemas.xmlsoap.org/soap/envelope/";
+        private static readonly XNamespace Tns = "http://tempuri.org/";
+        private static string s_sFolder;
+        private static readonly HashSet<string> s_oSessions = new HashSet<string>();
+        private static string s_sCallSession;
+
+        public static void Main(string[] args)
+        {
+            s_sFolder = args[1];
+            HttpListener oListener = new HttpListener();
+            oListener.Prefixes.Add(args[0]);
+            oListener.Start();
+            Console.WriteLine("listening on " + args[0]);
+            while (true)
+            {
+                HttpListenerContext oContext = oListener.GetContext();
+                try { Answer(oContext); }
+                catch (Exception ex) { Console.WriteLine(ex); }
+            }
+        }
+
+        private static void Answer(HttpListenerContext oContext)
+        {
+            XDocument oRequest = XDocument.Load(oContext.Request.InputStream);
+            XElement oCall = oRequest.Root.Element(Soap + "Body").Elements().First();
+            string sMethod = oCall.Name.LocalName;
+            XElement oHeader = oRequest.Root.Element(Soap + "Header");
+            XElement oSession = oHeader == null ? null : oHeader.Descendants().FirstOrDefault(e => e.Name.LocalName == "SessionID");
+            s_sCallSession = oSession == null ? null : oSession.Value;
+            Dictionary<string, string> oArgs = oCall.Elements().ToDictionary(e => e.Name.LocalName, e => e.Value);
+            Console.WriteLine(oContext.Request.Url.AbsolutePath + " " + sMethod);
+
+            XElement oBody;
+            Func<Dictionary<string, string>, object[]> fnHandler;
+            if (Handlers.TryGetValue(sMethod, out fnHandler))
+            {
+                // The first value is the method's result, then name/value pairs of its ref and out parameters.
+                object[] aValues = fnHandler(oArgs);
+                oBody = new XElement(Tns + (sMethod + "Response"), new XElement(Tns + (sMethod + "Result"), Text(aValues[0])));
+                for (int i = 1; i < aValues.Length; i += 2)
+                {
+                    string[] aList = aValues[i + 1] as string[];
+                    oBody.Add(new XElement(Tns + (string)aValues[i], aList == null ? (object)Text(aValues[i + 1]) : aList.Select(v => new XElement(Tns + "string", v))));
+                }
+            }
+            else
+            {
+                oContext.Response.StatusCode = 500;
+                oBody = new XElement(Soap + "Fault", new XElement("faultcode", "soap:Server"), new XElement("faultstring", sMethod + " is not served here"));
+            }
+            byte[] aResponse = Encoding.UTF8.GetBytes(new XDocument(new XElement(Soap + "Envelope",
+                new XAttribute(XNamespace.Xmlns + "soap", Soap.NamespaceName), new XElement(Soap + "Body", oBody))).ToString());
+            oContext.Response.ContentType = "text/xml; charset=utf-8";
+            oContext.Response.OutputStream.Write(aResponse, 0, aResponse.Length);
+            oContext.Response.Close();
+        }
+
+        private static string Text(object oValue)
+        {
+            if (oValue is bool) return (bool)oValue ? "true" : "false";
+            if (oValue is DateTime) return ((DateTime)oValue).ToString("yyyy-MM-ddTHH:mm:ss");
+            if (oValue is byte[]) return Convert.ToBase64String((byte[])oValue);
+            return Convert.ToString(oValue, System.Globalization.CultureInfo.InvariantCulture);
+        }
+
+        private static readonly Dictionary<string, Func<Dictionary<string, string>, object[]>> Handlers =
+            new Dictionary<string, Func<Dictionary<string, string>, object[]>>
+        {
+            { "IsAlive", a => new object[] { true } },
+            { "InitializeVersioning", a => new object[] { "Success", "outputParams", VersioningOutput() } },
+            { "AuthenticateUserSimple", AuthenticateUserSimple },
+            { "IsLoggedInRemotely", a => new object[] { s_sCallSession != null && s_oSessions.Contains(s_sCallSession) } },
+            { "GetServerManifestForUser", a => new object[] { "Success", "xmlApplications", ApplicationList() } },
+            { "GetListOfAutoloaderFilesWithVersions", a => {
+                string[] aNames = ServerData("autoloaderfiles.txt", "").Split(new[] { '\n', '\r' }, StringSplitOptions.RemoveEmptyEntries);
+                return new object[] { "Success", "AutoloaderFiles", aNames, "Versions", aNames.Select(n => Hash(Path.Combine(s_sFolder, "release", n.TrimStart('\\').Replace('\\', '/')))).ToArray() }; } },
+            { "GetApplicationName", a => new object[] { "Success", "applicationName", "Centerpoint" } },
+            { "CanAutoloaderDownload", a => new object[] { !File.Exists(Path.Combine(s_sFolder, "updating")) } },
+            { "GetRequiredDotNetVersions", a => new object[] { "Success", "VersionData", ServerData("DotNetVersions.xml", "<DotNetVersionDataList />") } },
+        };
+
+        /// <summary>Data the server keeps in a file of its folder, or its empty form when it keeps none.</summary>
+        private static string ServerData(string sFile, string sEmpty)
+        {
+            string sPath = Path.Combine(s_sFolder, sFile);
+            return File.Exists(sPath) ? File.ReadAllText(sPath) : sEmpty;
+        }
+
+        /// <summary>
+        /// The one application of this server, Centerpoint, with the manifest of the files in release/: for each its
+        /// size, time and MD5 hash, by which the client decides what changed.
+        /// </summary>
+        private static string ApplicationList()
+        {
+            string sRelease = Path.Combine(s_sFolder, "release");
+            XElement oFiles = new XElement("files");
+            foreach (string sFile in Directory.Exists(sRelease) ? Directory.GetFiles(sRelease, "*", SearchOption.AllDirectories) : new string[0])
+            {
+                FileInfo oInfo = new FileInfo(sFile);
+                string sHash = Hash(sFile);
+                oFiles.Add(new XElement("file", new XAttribute("name", sFile.Substring(sRelease.Length).Replace('/', '\\')),
+                    new XAttribute("version", sHash), new XAttribute("filesize", oInfo.Length), new XAttribute("filechunk", 1),
+                    new XAttribute("t", oInfo.LastWriteTimeUtc.ToString("yyyy-MM-dd HH:mm:ssZ", System.Globalization.CultureInfo.InvariantCulture))));
+            }
+            Func<string, object, XElement> fnValue = (n, v) => new XElement(n, new XAttribute("value", v));
+            return new XElement("applications", new XElement("application",
+                fnValue("id", new Guid(MD5.Create().ComputeHash(Encoding.UTF8.GetBytes("Centerpoint")))), fnValue("name", "Centerpoint"),
+                fnValue("installname", "Autoloader.exe"), fnValue("basepath", "\\"),
+                fnValue("manifestfile", new XElement("ZALDETIAManifest", oFiles).ToString()), fnValue("allusers", "True"))).ToString();
+        }
+
+        private static string Hash(string sFile)
+        {
+            using (Stream oStream = File.OpenRead(sFile))
+                return string.Concat(MD5.Create().ComputeHash(oStream).Select(b => b.ToString("x2")));
+        }
+
+        /// <summary>Tells the client which version of each service this server speaks: the first of both.</summary>
+        private static string VersioningOutput()
+        {
+            return new XElement("VersioningInitializationOutput", new XAttribute("version", 1),
+                new XElement("VersioningEnabled", "true"),
+                new XElement("ServerVersion", "1.0.0.0"),
+                new XElement("ServerCustomVersion", "0.0.0.0"),
+                new XElement("ServerMapping", new XElement("records",
+                    new XElement("record", new XElement("key", "AutoloaderServices"), new XElement("value", 1)),
+                    new XElement("record", new XElement("key", "SecureServices"), new XElement("value", 1))))).ToString();
+        }
+
+        /// <summary>A user of users.txt with the right password gets a new session; the user's id is made from the name.</summary>
+        private static object[] AuthenticateUserSimple(Dictionary<string, string> a)
+        {
+            string sUser, sPassword;
+            a.TryGetValue("username", out sUser);
+            if (!a.TryGetValue("password", out sPassword)) sPassword = "";
+            bool bKnown = sPassword.Length > 0 && File.ReadAllLines(Path.Combine(s_sFolder, "users.txt"))
+                .Select(l => l.Split(' ')).Any(p => p.Length == 2 && p[0] == sUser && p[1] == sPassword);
+            if (!bKnown)
+                return new object[] { false, "userID", Guid.Empty, "sessionID", "", "passwordExpirationDate", DateTime.MinValue };
+            Guid gUser = new Guid(MD5.Create().ComputeHash(Encoding.UTF8.GetBytes(sUser)));
+            string sSession = Guid.NewGuid().ToString("N");
+            s_oSessions.Add(sSession);
+            return new object[] { true, "userID", gUser, "sessionID", sSession, "passwordExpirationDate", DateTime.Today.AddYears(1) };
+        }
+    }
+}

@@ -1,0 +1,81 @@
+using System;
+using System.Diagnostics;
+using System.IO;
+using Xunit;
+
+namespace Suite.Tests
+{
+    public class AutoloaderTests
+    {
+        /// <summary>Copies the Autoloader and its libraries into a new installation folder, as the product installs them.</summary>
+        private static string MakeInstallFolder()
+        {
+            string sBuilt = Path.GetDirectoryName(typeof(ZALDETIA.Autoloader.Autoloader).Assembly.Location);
+            string sFolder = Path.Combine(Path.GetTempPath(), "autoloader-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(sFolder);
+            foreach (string sFile in Directory.GetFiles(sBuilt))
+            {
+                if (sFile.EndsWith(".dll") || sFile.EndsWith(".exe") || sFile.EndsWith(".so"))
+                    File.Copy(sFile, Path.Combine(sFolder, Path.GetFileName(sFile)));
+            }
+            return sFolder;
+        }
+
+        private static int RunAutoloader(string sFolder, string sArguments)
+        {
+            ProcessStartInfo oStart = new ProcessStartInfo("mono", "Autoloader.exe " + sArguments) { WorkingDirectory = sFolder, UseShellExecute = false };
+            oStart.EnvironmentVariables["MONO_IOMAP"] = "all";
+            using (Process oProcess = Process.Start(oStart))
+            {
+                Assert.True(oProcess.WaitForExit(120000));
+                return oProcess.ExitCode;
+            }
+        }
+
+        [Fact(Skip = "Runs once ZALDETIA.AutoloaderLib runs under Mono: its config path, its assembly-folder paths and its status form")]
+        public void LoginIsCheckedByTheServerAndAMissingPasswordExitsWithFour()
+        {
+            string sFolder = MakeInstallFolder(), sServer = Path.Combine(sFolder, "server");
+            Directory.CreateDirectory(sServer);
+            File.WriteAllText(Path.Combine(sServer, "users.txt"), "dealer s3cret\n");
+            System.Net.Sockets.TcpListener oPort = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+            oPort.Start();
+            string sAddress = "http://127.0.0.1:" + ((System.Net.IPEndPoint)oPort.LocalEndpoint).Port + "/";
+            oPort.Stop();
+            File.WriteAllText(Path.Combine(sFolder, "Autoloader.config"), "<configuration><autoloader RemoteServer1=\"" + sAddress +
+                "\" SecureService=\"SecureServices.asmx\" AutoloaderService=\"AutoloaderServices.asmx\" /></configuration>");
+            Process oServer = Process.Start(new ProcessStartInfo("mono", "\"" + typeof(AutoloaderServices.Program).Assembly.Location + "\" " + sAddress + " \"" + sServer + "\"")
+                { UseShellExecute = false, RedirectStandardOutput = true });
+            try
+            {
+                oServer.StandardOutput.ReadLine();
+                Assert.Equal(4, RunAutoloader(sFolder, "dealer \"\" NONE silentmode"));
+                Assert.NotEqual(4, RunAutoloader(sFolder, "dealer s3cret NONE silentmode"));
+            }
+            finally { oServer.Kill(); Directory.Delete(sFolder, true); }
+        }
+
+        [Fact]
+        public void RefusesToRunInAServerFolder()
+        {
+            string sFolder = MakeInstallFolder();
+            try
+            {
+                File.WriteAllText(Path.Combine(sFolder, "check.ontheserver"), "");
+                Assert.Equal(255, RunAutoloader(sFolder, "dealer s3cret NONE silentmode"));
+            }
+            finally { Directory.Delete(sFolder, true); }
+        }
+
+        [Fact]
+        public void ExitsWithOneWithoutItsConfiguration()
+        {
+            string sFolder = MakeInstallFolder();
+            try
+            {
+                Assert.Equal(1, RunAutoloader(sFolder, "dealer s3cret NONE silentmode"));
+            }
+            finally { Directory.Delete(sFolder, true); }
+        }
+    }
+}
