@@ -293,7 +293,9 @@ namespace WeltaRia.WebCommon
         /// This value is for creating testing data with a backward-compatible customized milestone. It is not recommended for other uses.
         /// </summary>
         CustomOriginallySHA512,
-        MD5_Cannonical_BOM_XML
+        MD5_Cannonical_BOM_XML,
+        Default = UnitConfiguration,
+        QuoteHashCode = UnitConfiguration
     }
 
     public enum QuoteHashCodeTypeVersion

@@ -6,6 +6,7 @@ using System.Drawing.Drawing2D;
 using DorroTo.LimitationControl;
 using System.ComponentModel.Design;
 using WeltaRia;
+using Point = System.Drawing.Point;
 using System.ComponentModel;
 
 namespace DorroTo.LimitationControl

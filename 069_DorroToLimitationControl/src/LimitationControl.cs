@@ -4,6 +4,7 @@ using System.Collections;
 using System.Windows.Forms;
 using System.Drawing.Drawing2D;
 using WeltaRia;
+using Point = System.Drawing.Point;
 using System.Drawing.Printing;
 using System.Drawing.Imaging;
 

@@ -6,14 +6,11 @@ using System.Linq;
 
 using ZALDETIA.CommonLibrary;
 using WeltaRia.Data;
-using WeltaRia.Extension;
 using ZALDETIA.User;
 using ZALDETIA.CommonLibrary.ProductGroups;
-using ZALDETIA.CommonLibrary.Utilities;
 
 namespace WeltaRia
 {
-    public delegate void GrilleAppQuestionChangeHandler(object sender, GrilleAppQuestionChangeEventArgs args);
 
     /// <summary>
     /// Summary description for AGrilleApp.

@@ -120,7 +120,7 @@ namespace WeltaRia
             set;
         }
 
-        public abstract User.clsUser UserObject
+        public abstract ZALDETIA.User.clsUser UserObject
         {
             get;
             set;

@@ -5,7 +5,6 @@ using System.Globalization;
 using System.Text;
 using System.Xml;
 using WeltaRia.Data;
-using WeltaRia.WebCommon.Extensions;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Preferences;

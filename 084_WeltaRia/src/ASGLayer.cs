@@ -2,7 +2,6 @@ using System;
 using System.Collections;
 using System.Xml;
 using ZALDETIA.CommonLibrary;
-using WeltaRia.WebCommon.Extensions;
 using DorroTo.RenderControl.Primes;
 
 namespace WeltaRia;

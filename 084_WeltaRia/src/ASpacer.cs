@@ -3,7 +3,6 @@ using System.Collections;
 using System.Drawing;
 using System.Xml;
 using DorroTo.RenderControl;
-using WeltaRia.WebCommon.Extensions;
 using DorroTo.RenderControl.Primes;
 
 namespace WeltaRia;

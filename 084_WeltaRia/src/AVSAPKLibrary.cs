@@ -1,7 +1,6 @@
 using System.Collections;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.Data;
-using ZALDETIA.TraceTool;
 using ZALDETIA.User;
 
 namespace WeltaRia

@@ -1,9 +1,7 @@
 using TraceTool;
 using System;
-using ZALDETIA.PKCommonLibrary;
 using ZALDETIA.CommonLibrary;
 using System.Collections;
-using ZALDETIA.CommonLibrary.GP;
 using System.Collections.Generic;
 using DorroTo.RenderControl.Primes;
 using WeltaRia.Data;

@@ -7,11 +7,7 @@ using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.StockUnits;
 using WeltaRia.Data;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.CommonLibrary.Performance;
-using ZALDETIA.CommonLibrary.Runtime;
-using ZALDETIA.CommonLibrary.IndexType;
 using System.Xml;
-using ZALDETIALogger;
 
 namespace WeltaRia
 {
@@ -67,7 +63,7 @@ namespace WeltaRia
         ///     Returns a list of name value pairs. This gets filled in the event ObjectDone is called.
         ///     This information will then be used to pre-fill the column pieces in PKDraw.
         /// </summary>
-        public abstract NameValue.clsNameValueList ReportValues { get; set; }
+        public abstract ZALDETIA.CommonLibrary.NameValue.clsNameValueList ReportValues { get; set; }
 
 
         /// <summary>
@@ -131,7 +127,7 @@ namespace WeltaRia
         public abstract AGrilleEngine GrilleEngine { get; set; }
         public abstract WindowSetList WindowSets { get; set; }
         public abstract IDataAccess DataAccess { get; set; }
-        public abstract NameValue.clsNamefValueList AvailableDiscounts { get; set; }
+        public abstract ZALDETIA.CommonLibrary.NameValue.clsNamefValueList AvailableDiscounts { get; set; }
         public abstract DiscountInfoList AvailableDiscountInfos { get; set; }
         public abstract PromotionList AvailablePromotions { get; set; }
         public abstract WarrantyList WarrantiesAvailable { get; set; }
@@ -529,7 +525,7 @@ namespace WeltaRia
         /// </summary>
         public abstract string WarehouseLocation { get; set; }
 
-        public abstract NameValue.clsNameValueList ExtraFields { get; set; }
+        public abstract ZALDETIA.CommonLibrary.NameValue.clsNameValueList ExtraFields { get; set; }
 
 
 
@@ -575,7 +571,7 @@ namespace WeltaRia
         public abstract float OABrickmouldWidth { get; set; }
         public abstract float OABrickmouldHeight { get; set; }
 
-        public abstract NameValue.clsNameValueLists CustomFieldCollection { get; set; }
+        public abstract ZALDETIA.CommonLibrary.NameValue.clsNameValueLists CustomFieldCollection { get; set; }
         public abstract string UnitType { get; set; }
 
         // APK-12124 Product filter

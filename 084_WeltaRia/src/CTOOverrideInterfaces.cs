@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Drawing;
-using ZALDETIA.CommonDetailsClasses;
 using WeltaRia.Data;
 
 using System.Xml.Serialization;
@@ -1026,7 +1025,7 @@ namespace WeltaRia
             // Under an inch backend, every millimetre default above is multiplied by 25.4 before
             // the extent check, so the bounds and the thickness stay in one unit. For example, a
             // thickness of 3 becomes 76.2, the lower clamp 12.7 and the upper clamp 127.
-            if (WindowGroup.DataAccess.BackendMeasurementType == ZALDETIA.CommonLibrary.ManufacturerMeasurementTypes.Inch)
+            if (WindowGroup.DataAccess.BackendMeasurementType == ZALDETIA.CommonLibrary.ManufacturerMeasurementTypes.Imperial)
             {
                 SiteThickness *= 25.4f; //convert thickness to inches
                 MinimumLengthForDisplay *= 25.4f;//convert length to inches

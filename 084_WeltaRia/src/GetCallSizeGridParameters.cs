@@ -1,5 +1,4 @@
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.TraceTool;
 
 namespace WeltaRia
 {

@@ -8,6 +8,10 @@ namespace WeltaRia
 		public GlassList(int capacity) : base(capacity){}
 		public GlassList(ICollection collection) : base(collection){}
 
+		/// <summary>Set when the glass changed, so its bill of materials and price modifiers are due again.</summary>
+		public bool BillOfMaterialsDirty { get; set; }
+		public bool PricingModifiersDirty { get; set; }
+
 		/// <summary>
 		/// The cast fails with InvalidCastException if a non-Glass item was stored through the base
 		/// list's untyped members.

@@ -56,7 +56,7 @@ namespace WeltaRia
         /// Default Constructors
         /// </summary>
 
-        public GrilleBar() : this(GrilleBarTypes.HORIZONTAL)
+        public GrilleBar() : this(GrilleBarTypes.Horizontal)
         {
 
         }
@@ -357,11 +357,11 @@ namespace WeltaRia
                     {
                         switch (s.SegmentType)
                         {
-                            case SegmentTypes.LINE:
+                            case SegmentTypes.Line:
                                 LineSegment ls = (LineSegment)s;
                                 dr.AddLine(ls.StartX, ls.StartY, ls.EndX, ls.EndY);
                                 break;
-                            case SegmentTypes.RADIUS:
+                            case SegmentTypes.Radius:
                                 RadiusSegment rs = (RadiusSegment)s;
                                 dr.AddArc(rs.CenterX, rs.CenterY, rs.Radius, rs.StartAngle, rs.EndAngle);
                                 break;
@@ -377,11 +377,11 @@ namespace WeltaRia
                     {
                         switch (s.SegmentType)
                         {
-                            case SegmentTypes.LINE:
+                            case SegmentTypes.Line:
                                 LineSegment ls = (LineSegment)s;
                                 dr.AddLine(ls.StartX, ls.StartY, ls.EndX, ls.EndY);
                                 break;
-                            case SegmentTypes.RADIUS:
+                            case SegmentTypes.Radius:
                                 RadiusSegment rs = (RadiusSegment)s;
                                 dr.AddArc(rs.CenterX, rs.CenterY, rs.Radius, rs.StartAngle, rs.EndAngle);
                                 break;
@@ -435,11 +435,11 @@ namespace WeltaRia
                 {
                     switch (s.SegmentType)
                     {
-                        case SegmentTypes.LINE:
+                        case SegmentTypes.Line:
                             LineSegment ls = (LineSegment)s;
                             dr.AddLine(ls.StartX, ls.StartY, ls.EndX, ls.EndY);
                             break;
-                        case SegmentTypes.RADIUS:
+                        case SegmentTypes.Radius:
                             RadiusSegment rs = (RadiusSegment)s;
                             dr.AddArc(rs.CenterX, rs.CenterY, rs.Radius, rs.StartAngle, rs.EndAngle);
                             break;
@@ -492,11 +492,11 @@ namespace WeltaRia
                 {
                     switch (s.SegmentType)
                     {
-                        case SegmentTypes.LINE:
+                        case SegmentTypes.Line:
                             LineSegment ls = (LineSegment)s;
                             dr.AddLine(ls.StartX, ls.StartY, ls.EndX, ls.EndY);
                             break;
-                        case SegmentTypes.RADIUS:
+                        case SegmentTypes.Radius:
                             RadiusSegment rs = (RadiusSegment)s;
                             dr.AddArc(rs.CenterX, rs.CenterY, rs.Radius, rs.StartAngle, rs.EndAngle);
                             break;
@@ -526,7 +526,7 @@ namespace WeltaRia
                 RadiusSegment rPcs;
                 // For radius bars, only the arc with the largest radius decides the two cut
                 // angles. Line segments are ignored. If no arc exists, the list comes back empty.
-                if (this.GrilleBarType == GrilleBarTypes.RADIUS)
+                if (this.GrilleBarType == GrilleBarTypes.Radius)
                 {
                     rPcs = null;
                     foreach (ISegment s in this.GrilleBarSegments)
@@ -559,7 +559,7 @@ namespace WeltaRia
                     bool isLinear = true;
                     foreach (ISegment s in this.GrilleBarSegments)
                     {
-                        if (s.SegmentType == SegmentTypes.RADIUS)
+                        if (s.SegmentType == SegmentTypes.Radius)
                         {
                             isLinear = false;
                         }
@@ -744,7 +744,7 @@ namespace WeltaRia
             // empty, and the caller's non-empty check then stops splitting.
             switch (IntersectionSegmentInTopBar.SegmentType)
             {
-                case SegmentTypes.LINE:
+                case SegmentTypes.Line:
                     bLastCollided = false;
                     topIntersSegment = (LineSegment)IntersectionSegmentInTopBar;
 
@@ -757,7 +757,7 @@ namespace WeltaRia
 
                         ISegment oToAdd = origBar.GrilleBarSegments[iSegCount];
 
-                        if (oToAdd.SegmentType == SegmentTypes.LINE)
+                        if (oToAdd.SegmentType == SegmentTypes.Line)
                         {
                             topSegment = (LineSegment)oToAdd;
                         }
@@ -768,7 +768,7 @@ namespace WeltaRia
 
                         PointF ptIntersection = PointF.Empty;
 
-                        if (oToAdd.SegmentType == SegmentTypes.LINE)
+                        if (oToAdd.SegmentType == SegmentTypes.Line)
                         {
                             float newTopSegmentAngle = Geometry.GetAngle(topSegment.StartX, topSegment.StartY, topSegment.EndX, topSegment.EndY);
                             // Coordinates are rounded to 4 decimals before the intersection test.
@@ -848,14 +848,14 @@ namespace WeltaRia
 
                     }
                     break;
-                case SegmentTypes.RADIUS:
+                case SegmentTypes.Radius:
                     RadiusSegment topRadiusSegment = (RadiusSegment)IntersectionSegmentInTopBar;
                     break;
             }
 
             switch (IntersectionSegmentInBotBar.SegmentType)
             {
-                case SegmentTypes.LINE:
+                case SegmentTypes.Line:
                     bLastCollided = false;
                     botIntersSegment = (LineSegment)IntersectionSegmentInBotBar;
                     
@@ -868,7 +868,7 @@ namespace WeltaRia
 
                         ISegment oToAdd = origBar.GrilleBarSegments[iSegCount];
 
-                        if (oToAdd.SegmentType == SegmentTypes.LINE)
+                        if (oToAdd.SegmentType == SegmentTypes.Line)
                         {
                             topSegment = (LineSegment)oToAdd;
                         }
@@ -879,7 +879,7 @@ namespace WeltaRia
 
                         PointF ptIntersection = PointF.Empty;
                         
-                        if (oToAdd.SegmentType == SegmentTypes.LINE)
+                        if (oToAdd.SegmentType == SegmentTypes.Line)
                         {
                             float newTopSegmentAngle = Geometry.GetAngle(topSegment.StartX, topSegment.StartY, topSegment.EndX, topSegment.EndY);
                             // The bottom side mirrors the top. A hit at the start point of the
@@ -952,7 +952,7 @@ namespace WeltaRia
 
                     }
                     break;
-                case SegmentTypes.RADIUS:
+                case SegmentTypes.Radius:
                     RadiusSegment botRadiusSegment = (RadiusSegment)IntersectionSegmentInBotBar;
                     break;
             }
@@ -990,10 +990,10 @@ namespace WeltaRia
 
             switch (IntersectionSegment.SegmentType)
             {
-                case SegmentTypes.RADIUS:
+                case SegmentTypes.Radius:
                     break;
 
-                case SegmentTypes.LINE:
+                case SegmentTypes.Line:
 
                     pntIntersection = PointF.Empty;
                     intersectionLine1 = (LineSegment)IntersectionSegment;
@@ -1003,7 +1003,7 @@ namespace WeltaRia
                         {
                             RadiusSegment radiusBaseSeg = null;
                             ISegment oToAdd = origBar.GrilleBarSegments[i];
-                            if (oToAdd.SegmentType == SegmentTypes.RADIUS)
+                            if (oToAdd.SegmentType == SegmentTypes.Radius)
                             {
                                 radiusBaseSeg = (RadiusSegment)oToAdd;
                             }
@@ -1011,7 +1011,7 @@ namespace WeltaRia
                             PointF ptIntersection = PointF.Empty;
                             PointF[] intersections = new PointF[2];
 
-                            if (oToAdd.SegmentType == SegmentTypes.RADIUS && Geometry.GetLineRadiusConnection(ref intersections, intersectionLine1.StartX, intersectionLine1.StartY, intersectionLine1.EndX, intersectionLine1.EndY, radiusBaseSeg.CenterX, radiusBaseSeg.CenterY, radiusBaseSeg.Radius))
+                            if (oToAdd.SegmentType == SegmentTypes.Radius && Geometry.GetLineRadiusConnection(ref intersections, intersectionLine1.StartX, intersectionLine1.StartY, intersectionLine1.EndX, intersectionLine1.EndY, radiusBaseSeg.CenterX, radiusBaseSeg.CenterY, radiusBaseSeg.Radius))
                             {
                                 ptIntersection = intersections[0];
 
@@ -1191,11 +1191,11 @@ namespace WeltaRia
                 // The sort order sets the walking direction. Horizontal bars sort farthest-first
                 // and all other types nearest-first, measured from the start of this bar's first
                 // segment.
-                if (gb.grillebartype == GrilleBarTypes.HORIZONTAL)
+                if (gb.grillebartype == GrilleBarTypes.Horizontal)
                 {
                     this.SortIntersectionsDesc(alIntersections);
                 }
-                else if (gb.grillebartype == GrilleBarTypes.VERTICAL)
+                else if (gb.grillebartype == GrilleBarTypes.Vertical)
                 {
                     this.SortIntersectionsAsc(alIntersections);
                 }
@@ -1211,7 +1211,7 @@ namespace WeltaRia
                     SegmentList alIntersections1List = (SegmentList)((ArrayList)alIntersections)[i];
                     switch (this.grillebartype)
                     {
-                        case GrilleBarTypes.HORIZONTAL:
+                        case GrilleBarTypes.Horizontal:
                             // SplitLineGrileBar fills the bar passed in and returns a new one. For
                             // horizontal bars the two are swapped, so the piece that carries on as
                             // the remainder is the returned one.
@@ -1220,10 +1220,10 @@ namespace WeltaRia
                             botGrilleBar = topGrilleBar;
                             topGrilleBar = swap;
                             break;
-                        case GrilleBarTypes.VERTICAL:
+                        case GrilleBarTypes.Vertical:
                             botGrilleBar = SplitLineGrileBar(topGrilleBar, gb, alIntersections1List);
                             break;
-                        case GrilleBarTypes.RADIUS:
+                        case GrilleBarTypes.Radius:
                             // SplitRadiusGrileBar leaves both bars without segments, so the check
                             // below ends the loop for radius bars and no children are added.
                             botGrilleBar = this.SplitRadiusGrileBar(topGrilleBar, gb, alIntersections1List);
@@ -1288,11 +1288,11 @@ namespace WeltaRia
                     RadiusSegment rs = new RadiusSegment();
                     switch (seg.SegmentType)
                     {
-                        case SegmentTypes.LINE:
+                        case SegmentTypes.Line:
                             ls = (LineSegment)seg;
                             dr.AddLine(ls.StartX, ls.StartY, ls.EndX, ls.EndY);
                             break;
-                        case SegmentTypes.RADIUS:
+                        case SegmentTypes.Radius:
                             rs = (RadiusSegment)seg;
                             dr.AddArc(rs.CenterX, rs.CenterY, rs.Radius, rs.StartAngle, rs.EndAngle);
                             break;
@@ -1505,7 +1505,7 @@ namespace WeltaRia
 
                         switch (s.SegmentType)
                         {
-                            case SegmentTypes.LINE:
+                            case SegmentTypes.Line:
 
                                 LineSegment ls = (LineSegment)s;
 
@@ -1526,7 +1526,7 @@ namespace WeltaRia
                                 myXmlTextWriter.WriteEndElement();
 
                                 break;
-                            case SegmentTypes.RADIUS:
+                            case SegmentTypes.Radius:
 
                                 RadiusSegment rs = (RadiusSegment)s;
 
@@ -1573,7 +1573,7 @@ namespace WeltaRia
 
                     switch (s.SegmentType)
                     {
-                        case SegmentTypes.LINE:
+                        case SegmentTypes.Line:
 
                             LineSegment ls = (LineSegment)s;
 
@@ -1594,7 +1594,7 @@ namespace WeltaRia
                             myXmlTextWriter.WriteEndElement();
 
                             break;
-                        case SegmentTypes.RADIUS:
+                        case SegmentTypes.Radius:
 
                             RadiusSegment rs = (RadiusSegment)s;
 
@@ -1640,7 +1640,7 @@ namespace WeltaRia
 
                     switch (s.SegmentType)
                     {
-                        case SegmentTypes.LINE:
+                        case SegmentTypes.Line:
 
                             LineSegment ls = (LineSegment)s;
 
@@ -1661,7 +1661,7 @@ namespace WeltaRia
                             myXmlTextWriter.WriteEndElement();
 
                             break;
-                        case SegmentTypes.RADIUS:
+                        case SegmentTypes.Radius:
 
                             RadiusSegment rs = (RadiusSegment)s;
 
@@ -1706,7 +1706,7 @@ namespace WeltaRia
 
                     switch (s.SegmentType)
                     {
-                        case SegmentTypes.LINE:
+                        case SegmentTypes.Line:
 
                             LineSegment ls = (LineSegment)s;
 
@@ -1727,7 +1727,7 @@ namespace WeltaRia
                             myXmlTextWriter.WriteEndElement();
 
                             break;
-                        case SegmentTypes.RADIUS:
+                        case SegmentTypes.Radius:
 
                             RadiusSegment rs = (RadiusSegment)s;
 

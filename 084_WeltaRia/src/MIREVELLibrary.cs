@@ -470,9 +470,9 @@ namespace WeltaRia
 
 		//function for CPP Customer library processing - should only be used to preview results for an CPP Library
 
-		public abstract object RunPKLibraryClassFunction(int ID, string ClassName, string FunctionName, object[] parms);
+		public abstract object RunPKLibraryClassFunction(int ID, string ClassName, string FunctionName, params object[] parms);
 
-		public abstract object RunPKLibraryClassFunction(string Name, string ClassName, string FunctionName, object[] parms);
+		public abstract object RunPKLibraryClassFunction(string Name, string ClassName, string FunctionName, params object[] parms);
 
 		public abstract void SetPKLibraryClassProperty(int ID, string ClassName, string PropertyName, object parm);
 

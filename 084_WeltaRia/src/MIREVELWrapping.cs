@@ -3,9 +3,7 @@ using System.Collections;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.Data;
 using DorroTo.RenderControl.Primes;
-using ZALDETIA.TraceTool;
 using ZALDETIA.User;
-using ZALDETIA.WebServicesCommon;
 
 namespace WeltaRia
 {

@@ -7,7 +7,10 @@ namespace WeltaRia
     {
         None,
         Inside,
-        Outside
+        Outside,
+        Both,
+        InternalEndStart,
+        Longest
     }
 
     /// <summary>

@@ -33,7 +33,7 @@ namespace WeltaRia
             float tol;
             // The tolerance depends on the backend unit and is taken from the first set's
             // DataAccess, so all sets are assumed to share one unit.
-            if (windowSets[0].DataAccess.BackendMeasurementType == ManufacturerMeasurementTypes.CM)
+            if (windowSets[0].DataAccess.BackendMeasurementType == ManufacturerMeasurementTypes.Metric)
             {
                 tol = 0.01f;
             }
@@ -212,7 +212,7 @@ namespace WeltaRia
                 return new MullList(0);
             }
             float tol;
-            if (windowSets[0].DataAccess.BackendMeasurementType == ManufacturerMeasurementTypes.CM)
+            if (windowSets[0].DataAccess.BackendMeasurementType == ManufacturerMeasurementTypes.Metric)
             {
                 tol = 0.01f;
             }

@@ -23,10 +23,10 @@ namespace WeltaRia
       this.m_oMull = Mull;
       this.m_oWG = WG;
       this.m_oNewWS = NewWS;
-      this.m_bUseExtended = this.m_oWG.SeldaVexAppConfig.UseExtendedMullDatabaseStructure;
+      this.m_bUseExtended = this.m_oWG.ParadigmPlusAppConfig.UseExtendedMullDatabaseStructure;
       // Tolerance for every value comparison in this class; wider when the backend measures in
       // English units.
-      if (this.m_oWG != null && this.m_oWG.DataAccess.BackendMeasurementType == ManufacturerMeasurementTypes.English)
+      if (this.m_oWG != null && this.m_oWG.DataAccess.BackendMeasurementType == ManufacturerMeasurementTypes.Imperial)
         this.m_fMullValueTolerance = 0.01f;
       else
         this.m_fMullValueTolerance = 1E-05f;
@@ -78,7 +78,7 @@ namespace WeltaRia
       AnswerList allowedValueAnswers = new AnswerList(this.m_oMull.Answers.Count);
       if (this.m_oMull.AllowsStandardValue)
       {
-        foreach (MullAnswer answer in (ZALDETIAArrayList<Answer>) this.m_oMull.Answers)
+        foreach (MullAnswer answer in this.m_oMull.Answers)
         {
           if (((Answer) answer).Visible && answer.mullType == this.m_oMull.MullType)
           {
@@ -101,7 +101,7 @@ namespace WeltaRia
       AnswerList answersAnyOption = new AnswerList(this.m_oMull.Answers.Count);
       if (this.m_oMull.AllowsStandardValue)
       {
-        foreach (MullAnswer answer in (ZALDETIAArrayList<Answer>) this.m_oMull.Answers)
+        foreach (MullAnswer answer in this.m_oMull.Answers)
         {
           if (((Answer) answer).Visible && answer.mullType == this.m_oMull.MullType)
             answersAnyOption.Add((Answer) answer);
@@ -117,7 +117,7 @@ namespace WeltaRia
     /// </summary>
     public static bool IsMullLocked(Mull Mull, AWindowGroup WindowGroup, bool IgnoreStacking)
     {
-      return Mull.Locked || !IgnoreStacking && Mull.MullOrientation == MullOrientations.Vertical && (WindowGroup.WindowSets.Count > 1 && !WindowGroup.WindowSets[0].CustomMulling) && !WindowGroup.SeldaVexAppConfig.UnlockVertMullsWhenStacked;
+      return Mull.Locked || !IgnoreStacking && Mull.MullOrientation == MullOrientations.Vertical && (WindowGroup.WindowSets.Count > 1 && !WindowGroup.WindowSets[0].CustomMulling) && !WindowGroup.ParadigmPlusAppConfig.UnlockVertMullsWhenStacked;
     }
 
     public bool IsMullLocked(bool IgnoreStacking) => MullHelper.IsMullLocked(this.m_oMull, this.m_oWG, IgnoreStacking);
@@ -132,10 +132,10 @@ namespace WeltaRia
     {
       if (this.m_oMull.AllowedMullTypesSet)
         return new MullTypeList((IEnumerable<MullTypes>) this.m_oMull.AllowedMullTypes);
-      bool flag1 = !this.m_oWG.SeldaVexAppConfig.HideFactoryMull;
-      bool flag2 = this.m_oWG.SeldaVexAppConfig.ShowFieldMull;
-      bool flag3 = this.m_oWG.SeldaVexAppConfig.ShowCommonMull;
-      bool flag4 = this.m_oWG.SeldaVexAppConfig.ShowAlignedWithMull;
+      bool flag1 = !this.m_oWG.ParadigmPlusAppConfig.HideFactoryMull;
+      bool flag2 = this.m_oWG.ParadigmPlusAppConfig.ShowFieldMull;
+      bool flag3 = this.m_oWG.ParadigmPlusAppConfig.ShowCommonMull;
+      bool flag4 = this.m_oWG.ParadigmPlusAppConfig.ShowAlignedWithMull;
       AWindowset windowsetForSettings = this.GetWindowsetForSettings();
       if (windowsetForSettings != null)
       {
@@ -158,9 +158,9 @@ namespace WeltaRia
         if (flag1)
         {
           flag1 = false;
-          foreach (MullAnswer answer in (ZALDETIAArrayList<Answer>) this.m_oMull.Answers)
+          foreach (MullAnswer answer in this.m_oMull.Answers)
           {
-            if (answer.mullType == MullTypes.Factory && ((Answer) answer).Visible)
+            if (answer.mullType == MullTypes.FactoryMull && ((Answer) answer).Visible)
             {
               flag1 = true;
               break;
@@ -170,9 +170,9 @@ namespace WeltaRia
         if (flag2)
         {
           flag2 = false;
-          foreach (MullAnswer answer in (ZALDETIAArrayList<Answer>) this.m_oMull.Answers)
+          foreach (MullAnswer answer in this.m_oMull.Answers)
           {
-            if (answer.mullType == MullTypes.Field && ((Answer) answer).Visible)
+            if (answer.mullType == MullTypes.FieldMull && ((Answer) answer).Visible)
             {
               flag2 = true;
               break;
@@ -182,9 +182,9 @@ namespace WeltaRia
         if (flag3)
         {
           flag3 = false;
-          foreach (MullAnswer answer in (ZALDETIAArrayList<Answer>) this.m_oMull.Answers)
+          foreach (MullAnswer answer in this.m_oMull.Answers)
           {
-            if (answer.mullType == MullTypes.Common && ((Answer) answer).Visible)
+            if (answer.mullType == MullTypes.CommonFrame && ((Answer) answer).Visible)
             {
               flag3 = true;
               break;
@@ -194,13 +194,13 @@ namespace WeltaRia
       }
       MullTypeList allowedMullTypes = new MullTypeList(4);
       if (flag1)
-        allowedMullTypes.Add(MullTypes.Factory);
+        allowedMullTypes.Add(MullTypes.FactoryMull);
       if (flag3)
-        allowedMullTypes.Add(MullTypes.Common);
+        allowedMullTypes.Add(MullTypes.CommonFrame);
       if (flag4)
         allowedMullTypes.Add(MullTypes.AlignedWith);
       if (flag2)
-        allowedMullTypes.Add(MullTypes.Field);
+        allowedMullTypes.Add(MullTypes.FieldMull);
       return allowedMullTypes;
     }
 
@@ -380,14 +380,14 @@ namespace WeltaRia
       if (allowedMullTypes.Count != 0 && !allowedMullTypes.Contains(this.m_oMull.MullType))
       {
         MullTypes mullTypes;
-        if (allowedMullTypes.Contains(MullTypes.Factory))
-          mullTypes = MullTypes.Factory;
-        else if (allowedMullTypes.Contains(MullTypes.Field))
-          mullTypes = MullTypes.Field;
+        if (allowedMullTypes.Contains(MullTypes.FactoryMull))
+          mullTypes = MullTypes.FactoryMull;
+        else if (allowedMullTypes.Contains(MullTypes.FieldMull))
+          mullTypes = MullTypes.FieldMull;
         else if (allowedMullTypes.Contains(MullTypes.AlignedWith))
           mullTypes = MullTypes.AlignedWith;
         else
-          mullTypes = MullTypes.Common;
+          mullTypes = MullTypes.CommonFrame;
         this.m_oMull.MullType = mullTypes;
         this.m_oMull.MullTypeAnsweredBy = AnsweredBy.System;
         flag = false;
@@ -659,7 +659,7 @@ namespace WeltaRia
           Answer currentAnswer = To.Answers.FindByMullTypeBackendName(To.MullType, From.CurrentAnswer.BackendName);
           if (currentAnswer == null)
           {
-            foreach (MullAnswer answer in (ZALDETIAArrayList<Answer>) To.Answers.FindAllByFloatValue(To.Value, this.m_fMullValueTolerance))
+            foreach (MullAnswer answer in To.Answers.FindAllByFloatValue(To.Value, this.m_fMullValueTolerance))
             {
               if (answer.mullType == To.MullType)
               {
@@ -1235,12 +1235,12 @@ namespace WeltaRia
       }
       // The remaining types are tried in the order Factory, Field, Common, AlignedWith, skipping
       // the old type already tried above.
-      if (!flag && allowedMullTypes.Contains(MullTypes.Factory) && (OldMull == null || OldMull.MullType != MullTypes.Factory))
-        flag = this.TryFindValidSetup(num1, MullTypes.Factory, OldMull);
-      if (!flag && allowedMullTypes.Contains(MullTypes.Field) && (OldMull == null || OldMull.MullType != MullTypes.Field))
-        flag = this.TryFindValidSetup(num1, MullTypes.Field, OldMull);
-      if (!flag && allowedMullTypes.Contains(MullTypes.Common) && (OldMull == null || OldMull.MullType != MullTypes.Common))
-        flag = this.TryFindValidSetup(num1, MullTypes.Common, OldMull);
+      if (!flag && allowedMullTypes.Contains(MullTypes.FactoryMull) && (OldMull == null || OldMull.MullType != MullTypes.FactoryMull))
+        flag = this.TryFindValidSetup(num1, MullTypes.FactoryMull, OldMull);
+      if (!flag && allowedMullTypes.Contains(MullTypes.FieldMull) && (OldMull == null || OldMull.MullType != MullTypes.FieldMull))
+        flag = this.TryFindValidSetup(num1, MullTypes.FieldMull, OldMull);
+      if (!flag && allowedMullTypes.Contains(MullTypes.CommonFrame) && (OldMull == null || OldMull.MullType != MullTypes.CommonFrame))
+        flag = this.TryFindValidSetup(num1, MullTypes.CommonFrame, OldMull);
       if (!flag && allowedMullTypes.Contains(MullTypes.AlignedWith) && (OldMull == null || OldMull.MullType != MullTypes.AlignedWith))
         flag = this.TryFindValidSetup(num1, MullTypes.AlignedWith, OldMull);
       if (!flag)

@@ -281,7 +281,7 @@ namespace WeltaRia
                 foreach (Mull m in myMulls)
                 {
                     //gets rid of big aligned ones
-                    if (m.MullType != MullTypes.Aligned)
+                    if (m.MullType != MullTypes.AlignedWith)
                         oPotentialKeepers.Add(m);
                     else if (m.Value < Params.MinimumAlignedWithGap)
                         oPotentialKeepers.Add(m);
@@ -371,7 +371,7 @@ namespace WeltaRia
                 foreach (Mull m in myMulls)
                 {
                     //gets rid of big aligned ones
-                    if (m.MullType != MullTypes.Aligned)
+                    if (m.MullType != MullTypes.AlignedWith)
                         oPotentialKeepers.Add(m);
                     else if (m.Value < Params.MinimumAlignedWithGap)
                         oPotentialKeepers.Add(m);
@@ -440,7 +440,7 @@ namespace WeltaRia
 
                 // This check has no non-negative guard, so a negative gap drops every aligned mull
                 // whose Value is not below it.
-                if (m.MullType == MullTypes.Aligned && m.Value >= Params.MinimumAlignedWithGap) //gets rid of big aligned ones
+                if (m.MullType == MullTypes.AlignedWith && m.Value >= Params.MinimumAlignedWithGap) //gets rid of big aligned ones
                     continue;
 
                 // Left and right mulls are skipped only when they have no windowsets on either
@@ -480,7 +480,7 @@ namespace WeltaRia
                 if (m.Height < Params.MinimumLengthForDisplay)
                     continue;
 
-                if (m.MullType == MullTypes.Aligned && m.Value >= Params.MinimumAlignedWithGap) //gets rid of big aligned ones
+                if (m.MullType == MullTypes.AlignedWith && m.Value >= Params.MinimumAlignedWithGap) //gets rid of big aligned ones
                     continue;
 
                 if (m.RightWindowSets.Count == 0 && m.LeftWindowSets.Count == 0)
@@ -513,7 +513,7 @@ namespace WeltaRia
                 if (m.Width < Params.MinimumLengthForDisplay)
                     continue;
 
-                if (m.MullType == MullTypes.Aligned && m.Value >= Params.MinimumAlignedWithGap) //gets rid of big aligned ones
+                if (m.MullType == MullTypes.AlignedWith && m.Value >= Params.MinimumAlignedWithGap) //gets rid of big aligned ones
                     continue;
 
                 // Top and bottom mulls are skipped when either side has no windowsets.
@@ -547,7 +547,7 @@ namespace WeltaRia
                 if (m.Width < Params.MinimumLengthForDisplay)
                     continue;
 
-                if (m.MullType == MullTypes.Aligned && m.Value >= Params.MinimumAlignedWithGap) //gets rid of big aligned ones
+                if (m.MullType == MullTypes.AlignedWith && m.Value >= Params.MinimumAlignedWithGap) //gets rid of big aligned ones
                     continue;
 
                 if (m.TopWindowSets.Count == 0 || m.BottomWindowSets.Count == 0)

@@ -515,7 +515,7 @@ namespace WeltaRia
                     {
                         return this.WindowsetCacheAssembly.Count;
                     }
-                case ZALDETIA.CommonLibrary.PKDLLTypes.Wrapping:
+                case ZALDETIA.CommonLibrary.PKDLLTypes.Wrap:
                     {
                         return this.WrappingCacheAssembly.Count;
                     }
@@ -558,7 +558,7 @@ namespace WeltaRia
                     {
                         return this.WindowSetCacheClass.Count;
                     }
-                case ZALDETIA.CommonLibrary.PKDLLTypes.Wrapping:
+                case ZALDETIA.CommonLibrary.PKDLLTypes.Wrap:
                     {
                         return this.WrappingCacheClass.Count;
                     }

@@ -135,7 +135,7 @@ namespace WeltaRia
                     BrandCache[r.BrandID].GrilleAppCacheClass.Remove(r.ID);
                 AllCachedGrilleApps.Remove(r);
                 if (allowLogging)
-                    LogPKCacheRemoval(PKDLLTypes.GAC, r.ID, r.BrandID, r.Assembly, r.MRUNumber);
+                    LogPKCacheRemoval(PKDLLTypes.GrilleApp, r.ID, r.BrandID, r.Assembly, r.MRUNumber);
             }
         }
 
@@ -147,7 +147,7 @@ namespace WeltaRia
                     BrandCache[r.BrandID].GrillePatternCacheClass.Remove(r.ID);
                 AllCachedGrillePatterns.Remove(r);
                 if (allowLogging)
-                    LogPKCacheRemoval(PKDLLTypes.GPC, r.ID, r.BrandID, r.Assembly, r.MRUNumber);
+                    LogPKCacheRemoval(PKDLLTypes.GrillePattern, r.ID, r.BrandID, r.Assembly, r.MRUNumber);
             }
         }
 
@@ -159,7 +159,7 @@ namespace WeltaRia
                     BrandCache[r.BrandID].WindowCacheClass.Remove(r.ID);
                 AllCachedWindows.Remove(r);
                 if (allowLogging)
-                    LogPKCacheRemoval(PKDLLTypes.WC, r.ID, r.BrandID, r.Assembly, r.MRUNumber);
+                    LogPKCacheRemoval(PKDLLTypes.Window, r.ID, r.BrandID, r.Assembly, r.MRUNumber);
             }
         }
 
@@ -180,7 +180,7 @@ namespace WeltaRia
         private void LogPKCacheRemoval(PKDLLTypes dllType, int dllID, int brandID, Assembly assembly, int mruNumber)
         {
             // Logs only when the CacheEviction flag is set in the log level bit mask.
-            if ((m_eLogLevel & PKCacheLogLevels.CacheEviction) == PKCacheLogLevels.CacheEviction)
+            if ((m_eLogLevel & PKCacheLogLevels.MRUEviction) == PKCacheLogLevels.MRUEviction)
             {
                 string data;
                 if (assembly != null)
@@ -781,11 +781,11 @@ namespace WeltaRia
                 // stream must still be consumed in order to reach the later lists.
                 if (PKCacheExclusions != null)
                 {
-                    if (PKCacheExclusions.Contains(PKDLLTypes.GAC))
+                    if (PKCacheExclusions.Contains(PKDLLTypes.GrilleApp))
                         GrilleAppMRUInfo.Clear();
-                    if (PKCacheExclusions.Contains(PKDLLTypes.GPC))
+                    if (PKCacheExclusions.Contains(PKDLLTypes.GrillePattern))
                         GrillePatternMRUInfo.Clear();
-                    if (PKCacheExclusions.Contains(PKDLLTypes.WC))
+                    if (PKCacheExclusions.Contains(PKDLLTypes.Window))
                         WindowMRUInfo.Clear();
                     if (PKCacheExclusions.Contains(PKDLLTypes.PKLibrary))
                         PKLibraryMRUInfo.Clear();

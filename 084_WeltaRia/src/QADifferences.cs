@@ -2,10 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Xml.XPath;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.DataAccessInterface;
-using ZALDETIA.TraceTool;
-using ZALDETIA.UserManagement.BusinessLogic;
-using ZALDETIA.DataAccessMethods;
 
 namespace WeltaRia
 {

@@ -3,8 +3,6 @@ using System.Collections.Generic;
 using ZALDETIA.CommonLibrary;
 using System.Xml.Serialization;
 using System.Runtime.InteropServices;
-using ZALDETIA.DataAccessInterface;
-using ZALDETIA.TraceTool;
 using System.Drawing;
 
 namespace WeltaRia
@@ -248,8 +246,8 @@ namespace WeltaRia
                 case QADifferenceType.GrillePatternQuestionAnswerChanged:
                     switch (this.QuestionType)
                     {
-                        case QuestionTypes.Numeric:
-                        case QuestionTypes.Text:
+                        case QuestionTypes.FreeNumeric:
+                        case QuestionTypes.FreeText:
                             valuesDiffer = (this.AnswerText != compareItem.AnswerText);
                             break;
                         default:
@@ -262,8 +260,8 @@ namespace WeltaRia
                 default:
                     switch (this.QuestionType)
                     {
-                        case QuestionTypes.Numeric:
-                        case QuestionTypes.Text:
+                        case QuestionTypes.FreeNumeric:
+                        case QuestionTypes.FreeText:
                             valuesDiffer = (this.AnswerText != compareItem.AnswerText);
                             break;
                         default:
@@ -386,7 +384,7 @@ namespace WeltaRia
                         returnVal.AnswerText = d.CurrentAnswer.StringValue;
 
                     returnVal.IsLocked = d.Locked;
-                    returnVal.ReferenceType = LimitationTypes.WindowSet;
+                    returnVal.ReferenceType = LimitationTypes.Windowset;
                     returnVal.ReferenceObject = d;
 
                     break;

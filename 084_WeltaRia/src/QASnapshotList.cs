@@ -1,9 +1,5 @@
 using System.Collections.Generic;
 using System.Xml.XPath;
-using ZALDETIA.DataAccessInterface;
-using ZALDETIA.TraceTool;
-using ZALDETIA.UserManagement.BusinessLogic;
-using ZALDETIA.DataAccessMethods;
 
 namespace WeltaRia
 {

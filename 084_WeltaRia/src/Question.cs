@@ -9,7 +9,12 @@ namespace WeltaRia
     {
         Inside,
         Outside,
-        Center
+        Center,
+        BigPiece,
+        Both,
+        E1,
+        E2,
+        XyPoint
     }
 
     public enum FromTakeoffAfterProductSelectionResult

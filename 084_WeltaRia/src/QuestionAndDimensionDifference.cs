@@ -123,7 +123,8 @@ namespace WeltaRia
     public enum SGUnitType
     {
         Custom,
-        Cabinet
+        Cabinet,
+        Sash
     }
 
     public enum SynchronizationContext

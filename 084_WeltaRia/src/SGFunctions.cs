@@ -317,7 +317,7 @@ namespace WeltaRia
 						bool bIntersected = false;
 						double x1 = double.NaN, x2 = double.NaN;
 						PointF pf1 = PointF.Empty, pf2 = PointF.Empty;
-						IntersectPoint ip=IntersectPoint.I;
+						IntersectPoint ip=IntersectPoint.OnOne;
 
 						switch (alPrimes[i].GetType().ToString())
 						{
@@ -335,19 +335,19 @@ namespace WeltaRia
 								DrawArc daPrime = (DrawArc)alPrimes[i];
 								float fTemp = 0f;
 								ip = PrimeHelper.DoTheyIntersect(dlHorizontalLine, daPrime, ref pf1, ref pf2, ref fTemp, LineLength);
-								if (ip.Equals(IntersectPoint.I))
+								if (ip.Equals(IntersectPoint.OnOne))
 								{
 									bIntersected = true;
 									x1 = pf1.X;
 									x2 = x1;
 								}
-								if (ip.Equals(IntersectPoint.II))
+								if (ip.Equals(IntersectPoint.OnTwo))
 								{
 									bIntersected = true;
 									x1 = pf2.X;
 									x2 = x1;
 								}
-								if (ip.Equals(IntersectPoint.III))
+								if (ip.Equals(IntersectPoint.OnBoth))
 								{
 									bIntersected = true;
 									x1 = pf1.X;

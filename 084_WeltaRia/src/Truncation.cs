@@ -1214,12 +1214,12 @@ namespace WeltaRia
                 foreach (ADrawItems oPrime in arrInput)
                 {
                     // Each outer prime is corrected in place before sorting and simplifying.
-                    SGFunctions.CorrectZALDETIAPrimeErrors(oPrime);
+                    SGFunctions.CorrectZALDETIAPrimeErrors(oPrime, 0.01, 0.00001);
                 }
 
-                ADrawItems[] arrSortedPrimes = SGFunctions.GetSortedPrimes(arrInput);
-                ADrawItems[] arrSimplifiedPrimes = SGFunctions.GetSimplifiedPrimes(arrSortedPrimes);
-                ADrawItems[] arrOffsettedPrimes = SGFunctions.GetOffsettedPrimes(arrSimplifiedPrimes, Width);
+                ADrawItems[] arrSortedPrimes = SGFunctions.GetSortedPrimes(arrInput, 0.01, 0.00001, null, null);
+                ADrawItems[] arrSimplifiedPrimes = SGFunctions.GetSimplifiedPrimes(arrSortedPrimes, 0.01, 0.00001);
+                ADrawItems[] arrOffsettedPrimes = SGFunctions.GetOffsettedPrimes(arrSimplifiedPrimes, Width, 0.01, 0.00001, null, null);
 
                 // If simplifying or offsetting gives nothing, the piece-based drawing is used
                 // instead, so the layer is not left empty.
@@ -1234,7 +1234,7 @@ namespace WeltaRia
                         // Closed ends join the offset and base outlines into whole pieces.
                         // Otherwise mitred end details are added. Both use the first outer prime
                         // as a guide.
-                        ADrawItems[] arrResult = SGFunctions.GetPiecePrimes(arrSimplifiedPrimes, arrOffsettedPrimes, oLCOuter.oPrimes[0] as ADrawItems);
+                        ADrawItems[] arrResult = SGFunctions.GetPiecePrimes(arrSimplifiedPrimes, arrOffsettedPrimes, oLCOuter.oPrimes[0] as ADrawItems, 0.01, 0.00001);
                         foreach (ADrawItems oPrime in arrResult)
                         {
                             oLCWidth.AddPrime(SGFunctions.GetNormallizedPrime(oPrime));
@@ -1622,7 +1622,7 @@ namespace WeltaRia
                     // Two pieces are neighbours when any chord of one comes within the current
                     // width of any chord of the other. NeighborEnd is whatever GetClosestDistance
                     // reports for that closest match.
-                    if (PrimeHelper.GetClosestDistance(oSelf, oFriend, ref NeighborEnd) < m_fWidth)
+                    if (PrimeHelper.GetClosestDistance(oSelf, oFriend, out NeighborEnd) < m_fWidth)
                     {
                         bIsNeighbor = true;
                         break;
@@ -1649,14 +1649,14 @@ namespace WeltaRia
             if (m_sTag.Equals("GenerateGlass"))
             {
                 PointF iPoint1P = new PointF(0f, 0f);
-                PointF iPoint2P = new Point(0, 0);
-                PointF cPoint1P = new Point(0, 0);
-                PointF cPoint2P = new Point(0, 0);
-                PointF referencePoint = new Point(0, 0);
+                PointF iPoint2P = new PointF(0, 0);
+                PointF cPoint1P = new PointF(0, 0);
+                PointF cPoint2P = new PointF(0, 0);
+                PointF referencePoint = new PointF(0, 0);
                 float d1P = 0f;
                 float d2P = 0f;
-                IntersectPoint iRet = IntersectPoint.Na;
-                IntersectPoint iRet2 = IntersectPoint.Na;
+                IntersectPoint iRet = IntersectPoint.None;
+                IntersectPoint iRet2 = IntersectPoint.None;
                 int found = 0;
 
                 int i;
@@ -1677,15 +1677,15 @@ namespace WeltaRia
                         switch (s)
                         {
                             case "DorroTo.RenderControl.Primes.DrawLine":
-                                if (iRet == IntersectPoint.Number1)
+                                if (iRet == IntersectPoint.OnOne)
                                 {
                                     curPoint = iPoint1P;
                                 }
-                                else if (iRet == IntersectPoint.Number2)
+                                else if (iRet == IntersectPoint.OnTwo)
                                 {
                                     curPoint = iPoint2P;
                                 }
-                                else if (iRet == IntersectPoint.Both)
+                                else if (iRet == IntersectPoint.OnBoth)
                                 {
                                     curPoint = iPoint1P;
                                     curPoint2 = iPoint2P;
@@ -1717,15 +1717,15 @@ namespace WeltaRia
 
                                 break;
                             case "DorroTo.RenderControl.Primes.DrawArc":
-                                if (iRet == IntersectPoint.Number1)
+                                if (iRet == IntersectPoint.OnOne)
                                 {
                                     curPoint = iPoint1P;
                                 }
-                                else if (iRet == IntersectPoint.Number2)
+                                else if (iRet == IntersectPoint.OnTwo)
                                 {
                                     curPoint = iPoint2P;
                                 }
-                                else if (iRet == IntersectPoint.Both)
+                                else if (iRet == IntersectPoint.OnBoth)
                                 {
                                     curPoint = iPoint1P;
                                     curPoint2 = iPoint2P;
@@ -1739,18 +1739,18 @@ namespace WeltaRia
                                 // For arcs, the crossing with the other piece's origin chord
                                 // decides which end of the arc is cut.
                                 iRet2 = PrimeHelper.DoTheyIntersect(oChord, oOriginPrime, out cPoint1P, out cPoint2P, out d2P, 0.008f);
-                                if (iRet2 == IntersectPoint.Number1)
+                                if (iRet2 == IntersectPoint.OnOne)
                                 {
                                     // intersection was too tiny, clean it up.
                                     PrimeHelper.FindClosestEnd(oChord, cPoint1P, out referencePoint, out found);
                                     cpSelf.SetTruncationInfo(true, i, found, curPoint, d1P, distance);
                                 }
-                                else if (iRet2 == IntersectPoint.Number2)
+                                else if (iRet2 == IntersectPoint.OnTwo)
                                 {
                                     PrimeHelper.FindClosestEnd(oChord, cPoint2P, out referencePoint, out found);
                                     cpSelf.SetTruncationInfo(true, i, found, curPoint, d1P, distance);
                                 }
-                                else if (iRet2 == IntersectPoint.Both)
+                                else if (iRet2 == IntersectPoint.OnBoth)
                                 {
                                     float start;
                                     float end;
@@ -1867,8 +1867,8 @@ namespace WeltaRia
 
                     // Enum order is relied on: Number1 and Number2 are single crossings, and
                     // anything greater is treated as no usable crossing.
-                    bIP[i] = recIP[i, 0] > IntersectPoint.Number2 || recIP[i, 1] > IntersectPoint.Number2 ? false : true;
-                    if (recIP[i, 0] <= IntersectPoint.Number2 && recIP[i, 1] <= IntersectPoint.Number2)
+                    bIP[i] = recIP[i, 0] > IntersectPoint.OnTwo || recIP[i, 1] > IntersectPoint.OnTwo ? false : true;
+                    if (recIP[i, 0] <= IntersectPoint.OnTwo && recIP[i, 1] <= IntersectPoint.OnTwo)
                     {
                         bIPoint = true;
                     }
@@ -1892,12 +1892,12 @@ namespace WeltaRia
                     {
                         int k = 0;
                         bool bSet = false;
-                        if (recIP[i, j].Equals(IntersectPoint.Number1))
+                        if (recIP[i, j].Equals(IntersectPoint.OnOne))
                         {
                             k = 0;
                             bSet = true;
                         }
-                        if (recIP[i, j].Equals(IntersectPoint.Number2))
+                        if (recIP[i, j].Equals(IntersectPoint.OnTwo))
                         {
                             k = 1;
                             bSet = true;
@@ -1929,7 +1929,7 @@ namespace WeltaRia
                 {
                     for (int j = 0; j < 2; j++)
                     {
-                        if (recIP[i, j] <= IntersectPoint.Number2)
+                        if (recIP[i, j] <= IntersectPoint.OnTwo)
                         {
                             // for lines it's easy - point1 and point2
                             if (cpSelf.Pair[i] is DrawLine)
@@ -2235,13 +2235,13 @@ namespace WeltaRia
                             // get intersection with vertical line at ui.
                             IntersectPoint iRet = PrimeHelper.DoTheyIntersect(new DrawLine(ui, Y2, ui, Y1, 0f, Color.Beige, 0), LC.oPrimes[i], out start, out end, out dist, .04f);
                             // reset point to intersect point
-                            if (iRet == IntersectPoint.Number1 || iRet == IntersectPoint.Number2)
+                            if (iRet == IntersectPoint.OnOne || iRet == IntersectPoint.OnTwo)
                             {
-                                if (iRet == IntersectPoint.Number1)
+                                if (iRet == IntersectPoint.OnOne)
                                 {
                                     ay = start.Y;
                                 }
-                                else if (iRet == IntersectPoint.Number2)
+                                else if (iRet == IntersectPoint.OnTwo)
                                 {
                                     ay = end.Y;
                                 }
@@ -2336,13 +2336,13 @@ namespace WeltaRia
                         if (System.Math.Abs(ay - by) > 0f)
                         {
                             IntersectPoint iRet = PrimeHelper.DoTheyIntersect(new DrawLine(X1, uj, X2, uj, 0f, Color.Beige, 0), LC.oPrimes[i], out start, out end, out dist, .04f);
-                            if (iRet == IntersectPoint.Number1 || iRet == IntersectPoint.Number2)
+                            if (iRet == IntersectPoint.OnOne || iRet == IntersectPoint.OnTwo)
                             {
-                                if (iRet == IntersectPoint.Number1)
+                                if (iRet == IntersectPoint.OnOne)
                                 {
                                     ax = start.X;
                                 }
-                                else if (iRet == IntersectPoint.Number2)
+                                else if (iRet == IntersectPoint.OnTwo)
                                 {
                                     ax = end.X;
                                 }
@@ -2501,12 +2501,12 @@ namespace WeltaRia
                         IntersectPoint iRet = PrimeHelper.DoTheyIntersect(lTestPrime, LC.oPrimes[i], out startPoint, out endPoint, out dist, .04f);
 
                         // reset point
-                        if (iRet == IntersectPoint.Number1)
+                        if (iRet == IntersectPoint.OnOne)
                         {
                             X1 = startPoint.X;
                             X2 = startPoint.X;
                         }
-                        else if (iRet == IntersectPoint.Number2)
+                        else if (iRet == IntersectPoint.OnTwo)
                         {
                             X1 = endPoint.X;
                             X2 = endPoint.X;
@@ -2582,15 +2582,15 @@ namespace WeltaRia
                 DrawLine oDLA = (DrawLine)oOriginPrime1;
                 switch (iRet2)
                 {
-                    case IntersectPoint.Number1:
+                    case IntersectPoint.OnOne:
                         bFound = true;
                         ptSplitPoint1C1 = ptOut1;
                         break;
-                    case IntersectPoint.Number2:
+                    case IntersectPoint.OnTwo:
                         bFound = true;
                         ptSplitPoint1C1 = ptOut2;
                         break;
-                    case IntersectPoint.Both:
+                    case IntersectPoint.OnBoth:
                         double d1 = System.Math.Sqrt(SqrDistance(new PointF(oDLA.X1, oDLA.Y1), ptOut1));
                         double d2 = System.Math.Sqrt(SqrDistance(new PointF(oDLA.X1, oDLA.Y1), ptOut2));
                         // The two crossings are sorted by distance from the line's own first
@@ -2690,7 +2690,7 @@ namespace WeltaRia
                 float f2 = 0f;
                 // An arc is split only at a single crossing. f, taken from DoTheyIntersect, is
                 // used as the split angle.
-                if (iRet2 == IntersectPoint.Number1 || iRet2 == IntersectPoint.Number2)
+                if (iRet2 == IntersectPoint.OnOne || iRet2 == IntersectPoint.OnTwo)
                 {
                     bFound = true;
                     f2 = f;
@@ -2777,9 +2777,9 @@ namespace WeltaRia
                             PointF ptOut1 = new PointF(0f, 0f);
                             PointF ptOut2 = new PointF(0f, 0f);
                             float f;
-                            IntersectPoint iRet = IntersectPoint.Na;
+                            IntersectPoint iRet = IntersectPoint.None;
                             iRet = PrimeHelper.DoTheyIntersect(oChord, oOriginal2, out ptOut1, out ptOut2, out f);
-                            if (iRet <= IntersectPoint.Number2)
+                            if (iRet <= IntersectPoint.OnTwo)
                             {
                                 // Decrementing k after RemoveAt keeps the loop from skipping the
                                 // next chord.
@@ -2823,7 +2823,7 @@ namespace WeltaRia
                 float fSegmentWidth = .02f;
                 foreach (Node n in alPoints)
                 {
-                    float fOnPrime;
+                    float fOnPrime = 0f;
                     // Once a point is marked it stays marked, and points that already record this
                     // origin are skipped, so a piece is never tested against its own ends.
                     if (!n.bOnAnotherLine && !n.ArcsPrime.Contains(oOriginPrime) && !n.LinesPrime.Contains(oOriginPrime))
@@ -2834,7 +2834,7 @@ namespace WeltaRia
                         }
                         else if (oOriginPrime is DrawArc)
                         {
-                            n.bOnAnotherLine = PrimeHelper.IsPointOnArc((DrawArc)oOriginPrime, n.point, out fOnPrime, fSegmentWidth);
+                            n.bOnAnotherLine = PrimeHelper.IsPointOnArc((DrawArc)oOriginPrime, n.point, ref fOnPrime, fSegmentWidth);
                         }
                     }
                 }

@@ -27,13 +27,18 @@ namespace WeltaRia
 			Default,
 			Channel,
 			Caming,
-			Spacer
+			Spacer,
+			Butt,
+			Casing,
+			LayerContainer,
+			Visible
 		}
 
 		public enum PickType
 		{
 			Extend,
-			Remove
+			Remove,
+			Heavier
 		}
 		
 		private int SerializationVersion;

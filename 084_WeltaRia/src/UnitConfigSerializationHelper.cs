@@ -4,6 +4,7 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Xml;
 using ZALDETIA.CommonLibrary;
+[assembly: System.Runtime.CompilerServices.InternalsVisibleTo("WeltaRia.WindowClassLibrary")]
 
 namespace WeltaRia
 {

@@ -190,7 +190,7 @@ namespace WeltaRia
 			windowSets = new WindowSetList();
 			// The handler is attached only to this list instance. Replacing WindowSets later drops
 			// the registration.
-			windowSets.WindowSetAdded +=new ZALDETIA.CommonLibrary.WindowSetList.OnWindowSetAddedHandler(OnWindowsetAdded);
+			windowSets.WindowSetAdded +=new WindowSetList.OnWindowSetAddedHandler(OnWindowsetAdded);
 			windows = new WindowList();
 			mulls = new MullList();
 			opc = new PrimeContainer();
@@ -657,7 +657,7 @@ namespace WeltaRia
                     // value ("0" on a new line).
                     if ((DataAccess != null) && (DataAccess.DataAccessMode != DataAccessModes.None))
                     {
-                        Workstation workCenter = odataaccess.GetWorkstationForMultiLevelBom(sFinishFacility);
+                        Workstation workCenter = (Workstation)odataaccess.GetWorkstationForMultiLevelBom(sFinishFacility);
                         if (workCenter == null)
                             throw new Exception("ERROR (FinishFacility) - can't find workcenter " + sFinishFacility);
 
@@ -673,11 +673,11 @@ namespace WeltaRia
         }
 		public sealed override AWorkCenter GetWorkcenter(string name)
 		{
-			return odataaccess.GetWorkstation(name);
+			return (AWorkCenter)odataaccess.GetWorkstation(name);
 		}
         public sealed override Workstation GetWorkcenterForMultilevelBom(string name)
         {
-            return odataaccess.GetWorkstationForMultiLevelBom(name);
+            return (Workstation)odataaccess.GetWorkstationForMultiLevelBom(name);
         }
 
 		public override string SolarHeatGain { get { return sSolarHeatGain; } set { sSolarHeatGain = value; } }
@@ -1337,19 +1337,19 @@ namespace WeltaRia
 									//match question type
 									switch(oLayQuestion.QuestionType)
 									{
-										case QuestionTypes.IntegerInput:
+										case QuestionTypes.FreeNumeric:
 											// Float values are compared with exact equality.
 											// Values that differ only by rounding count as
 											// different answers.
 											if (oQuestion.CurrentFloatValue == oLayQuestion.CurrentFloatValue)
 												bLayoutMatch = true;
 											break;
-										case QuestionTypes.StringInput:
+										case QuestionTypes.FreeText:
 											if (oQuestion.CurrentStringValue == oLayQuestion.CurrentStringValue)
 												bLayoutMatch = true;
 											break;
-										case QuestionTypes.RadioList:
-										case QuestionTypes.DropDownList:
+										case QuestionTypes.MultiChoiceNumeric:
+										case QuestionTypes.MultiChoiceText:
 											// For list questions, the result question matches when
 											// any of its answers has the ID of the current layout
 											// answer. A result can therefore list several
@@ -1393,16 +1393,16 @@ namespace WeltaRia
 											//match question type
 											switch(oWQuestion.QuestionType)
 											{
-												case QuestionTypes.IntegerInput:
+												case QuestionTypes.FreeNumeric:
 													if (oQuestion.CurrentFloatValue == oWQuestion.CurrentFloatValue)
 														bWindowMatch = true;
 													break;
-												case QuestionTypes.StringInput:
+												case QuestionTypes.FreeText:
 													if (oQuestion.CurrentStringValue == oWQuestion.CurrentStringValue)
 														bWindowMatch = true;
 													break;
-												case QuestionTypes.RadioList:
-												case QuestionTypes.DropDownList:
+												case QuestionTypes.MultiChoiceNumeric:
+												case QuestionTypes.MultiChoiceText:
 													if (oWQuestion.CurrentAnswer != null)
 														foreach (Answer oAnswer in oQuestion.Answers)
 															if (oAnswer.ID == oWQuestion.CurrentAnswer.ID)

@@ -8,13 +8,10 @@ using System.Text;
 using System.Xml;
 using WeltaRia;
 using WeltaRia.Data;
-using WeltaRia.TaskEngine.DataModels;
-using ZALDETIA.WinTouch.DataModels.IDH;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.User;
-using ZALDETIA.VolumeDiscount.DataModels;
 
 namespace WeltaRia
 {
@@ -1423,7 +1420,7 @@ namespace WeltaRia
 			return;
 		}
 
-		public sealed override object RunPKLibraryClassFunction(int ID, string ClassName, string FunctionName, object[] parms)
+		public sealed override object RunPKLibraryClassFunction(int ID, string ClassName, string FunctionName, params object[] parms)
 		{
 			InterfaceTraceHelper.AddDebugTrace(this, m_cTracePrefix + "RunPKLibraryClassFunction");
 
@@ -1493,7 +1490,7 @@ namespace WeltaRia
 			return oReturn;
 		}
 
-		public sealed override object RunPKLibraryClassFunction(string Name, string ClassName, string FunctionName, object[] parms)
+		public sealed override object RunPKLibraryClassFunction(string Name, string ClassName, string FunctionName, params object[] parms)
 		{
 			// The name is resolved to its ID through the cache, so it is looked up in the data
 			// layer only once.
@@ -2076,7 +2073,7 @@ namespace WeltaRia
 			if (Params.DimensionSet == PricingVariableDimensions.Windowset && Params.Windowset != null)
 			{
 				// Lookup the windowset-level dimensional pricing.
-				if (Params.RoundFirst == WeltaRia.Data.RoundFirst.Interpolation)
+				if (Params.RoundFirst == WeltaRia.Data.RoundFirst.InterpolateAll)
 				{
 					// Interpolation takes precedence: BestFit is not consulted when RoundFirst is
 					// Interpolation, and no edge interpolation is requested.
@@ -2088,11 +2085,11 @@ namespace WeltaRia
 					{
 						// The lookup return code is written to a local and never read, so only the
 						// price value reaches the caller.
-						result = Params.DataAccess.LookupPricingDimBestFit(Params.PricingCode, Params.PricingGroupID.ToString(), Params.Windowset.Width, Params.Windowset.Height, out returnCode, Params.PriceBookID);
+						result = Params.DataAccess.LookupPricingDimBestFit(Params.PricingCode, Params.PricingGroupID.ToString(), Params.Windowset.Width, Params.Windowset.Height, ref returnCode, Params.PriceBookID);
 					}
 					else
 					{
-						result = Params.DataAccess.LookupPricingDim(Params.PricingCode, Params.PricingGroupID.ToString(), Params.Windowset.Width, Params.Windowset.Height, out returnCode, Params.RoundFirst, Params.PriceBookID);
+						result = Params.DataAccess.LookupPricingDim(Params.PricingCode, Params.PricingGroupID.ToString(), Params.Windowset.Width, Params.Windowset.Height, ref returnCode, Params.RoundFirst, Params.PriceBookID);
 					}
 				}
 			}
@@ -2181,7 +2178,7 @@ namespace WeltaRia
 					if (glass != null)
 					{
 						// Only lookup for the supplied glass, if it's not null
-						if (rorder == WeltaRia.Data.RoundFirst.Interpolation)
+						if (rorder == WeltaRia.Data.RoundFirst.InterpolateAll)
 						{
 							lReturn = DataAccess.LookupPricingDimInterpolation(PriceCode, PriceGroupID, glass.Width, glass.Height, PriceBookID, WeltaRia.Data.EdgeInterpolation.NoEdgeInterpolation);
 						}
@@ -2189,11 +2186,11 @@ namespace WeltaRia
 						{
 							if (BestFit)
 							{
-								lReturn = DataAccess.LookupPricingDimBestFit(PriceCode, PriceGroupID.ToString(), glass.Width, glass.Height, out c, PriceBookID);
+								lReturn = DataAccess.LookupPricingDimBestFit(PriceCode, PriceGroupID.ToString(), glass.Width, glass.Height, ref c, PriceBookID);
 							}
 							else
 							{
-								lReturn = DataAccess.LookupPricingDim(PriceCode, PriceGroupID.ToString(), glass.Width, glass.Height, out c, rorder, PriceBookID);
+								lReturn = DataAccess.LookupPricingDim(PriceCode, PriceGroupID.ToString(), glass.Width, glass.Height, ref c, rorder, PriceBookID);
 							}
 						}
 					}
@@ -2212,7 +2209,7 @@ namespace WeltaRia
 						// get the dimensional lookup for the sum of all the glasses
 						foreach (Glass g in unit.glass)
 						{
-							if (rorder == WeltaRia.Data.RoundFirst.Interpolation)
+							if (rorder == WeltaRia.Data.RoundFirst.InterpolateAll)
 							{
 								lReturn += DataAccess.LookupPricingDimInterpolation(PriceCode, PriceGroupID, g.Width, g.Height, PriceBookID, WeltaRia.Data.EdgeInterpolation.NoEdgeInterpolation);
 							}
@@ -2220,11 +2217,11 @@ namespace WeltaRia
 							{
 								if (BestFit)
 								{
-									lReturn += DataAccess.LookupPricingDimBestFit(PriceCode, PriceGroupID.ToString(), g.Width, g.Height, out c, PriceBookID);
+									lReturn += DataAccess.LookupPricingDimBestFit(PriceCode, PriceGroupID.ToString(), g.Width, g.Height, ref c, PriceBookID);
 								}
 								else
 								{
-									lReturn += DataAccess.LookupPricingDim(PriceCode, PriceGroupID.ToString(), g.Width, g.Height, out c, rorder, PriceBookID);
+									lReturn += DataAccess.LookupPricingDim(PriceCode, PriceGroupID.ToString(), g.Width, g.Height, ref c, rorder, PriceBookID);
 								}
 							}
 						}
@@ -2240,7 +2237,7 @@ namespace WeltaRia
 							unit = unit.ParentWindow;
 						}
 
-						if (rorder == WeltaRia.Data.RoundFirst.Interpolation)
+						if (rorder == WeltaRia.Data.RoundFirst.InterpolateAll)
 						{
 							lReturn = DataAccess.LookupPricingDimInterpolation(PriceCode, PriceGroupID, unit.Width, unit.Height, PriceBookID, WeltaRia.Data.EdgeInterpolation.NoEdgeInterpolation);
 						}
@@ -2248,11 +2245,11 @@ namespace WeltaRia
 						{
 							if (BestFit)
 							{
-								lReturn = DataAccess.LookupPricingDimBestFit(PriceCode, PriceGroupID.ToString(), unit.Width, unit.Height, out c, PriceBookID);
+								lReturn = DataAccess.LookupPricingDimBestFit(PriceCode, PriceGroupID.ToString(), unit.Width, unit.Height, ref c, PriceBookID);
 							}
 							else
 							{
-								lReturn = DataAccess.LookupPricingDim(PriceCode, PriceGroupID.ToString(), unit.Width, unit.Height, out c, rorder, PriceBookID);
+								lReturn = DataAccess.LookupPricingDim(PriceCode, PriceGroupID.ToString(), unit.Width, unit.Height, ref c, rorder, PriceBookID);
 							}
 						}
 					}
@@ -2260,7 +2257,7 @@ namespace WeltaRia
 					{
 						foreach (AWindow temp in common.Windows)
 						{
-							if (rorder == WeltaRia.Data.RoundFirst.Interpolation)
+							if (rorder == WeltaRia.Data.RoundFirst.InterpolateAll)
 							{
 								lReturn += DataAccess.LookupPricingDimInterpolation(PriceCode, PriceGroupID, temp.Width, temp.Height, PriceBookID, WeltaRia.Data.EdgeInterpolation.NoEdgeInterpolation);
 							}
@@ -2268,11 +2265,11 @@ namespace WeltaRia
 							{
 								if (BestFit)
 								{
-									lReturn += DataAccess.LookupPricingDimBestFit(PriceCode, PriceGroupID.ToString(), temp.Width, temp.Height, out c, PriceBookID);
+									lReturn += DataAccess.LookupPricingDimBestFit(PriceCode, PriceGroupID.ToString(), temp.Width, temp.Height, ref c, PriceBookID);
 								}
 								else
 								{
-									lReturn += DataAccess.LookupPricingDim(PriceCode, PriceGroupID.ToString(), temp.Width, temp.Height, out c, rorder, PriceBookID);
+									lReturn += DataAccess.LookupPricingDim(PriceCode, PriceGroupID.ToString(), temp.Width, temp.Height, ref c, rorder, PriceBookID);
 								}
 							}
 						}
@@ -2281,7 +2278,7 @@ namespace WeltaRia
 
 				case PricingVariableDimensions.RoughOpening:
 					// Only lookup for the supplied window
-					if (rorder == WeltaRia.Data.RoundFirst.Interpolation)
+					if (rorder == WeltaRia.Data.RoundFirst.InterpolateAll)
 					{
 						// Rough opening uses the unit's Width and Height directly and does not
 						// climb to the parent unit, so a non-null unit is expected here.
@@ -2291,11 +2288,11 @@ namespace WeltaRia
 					{
 						if (BestFit)
 						{
-							lReturn = DataAccess.LookupPricingDimBestFit(PriceCode, PriceGroupID.ToString(), unit.Width, unit.Height, out c, PriceBookID);
+							lReturn = DataAccess.LookupPricingDimBestFit(PriceCode, PriceGroupID.ToString(), unit.Width, unit.Height, ref c, PriceBookID);
 						}
 						else
 						{
-							lReturn = DataAccess.LookupPricingDim(PriceCode, PriceGroupID.ToString(), unit.Width, unit.Height, out c, rorder, PriceBookID);
+							lReturn = DataAccess.LookupPricingDim(PriceCode, PriceGroupID.ToString(), unit.Width, unit.Height, ref c, rorder, PriceBookID);
 						}
 					}
 					// The rough opening lookup follows the same order as the other cases:
@@ -2313,7 +2310,7 @@ namespace WeltaRia
 						// mulled group is priced as a single rectangle.
 						wg.GetOverallDimensions(true, true, out iWidth, out iHeight);
 
-						if (rorder == WeltaRia.Data.RoundFirst.Interpolation)
+						if (rorder == WeltaRia.Data.RoundFirst.InterpolateAll)
 						{
 							lReturn = DataAccess.LookupPricingDimInterpolation(PriceCode, PriceGroupID, iWidth, iHeight, PriceBookID, WeltaRia.Data.EdgeInterpolation.NoEdgeInterpolation);
 						}
@@ -2321,11 +2318,11 @@ namespace WeltaRia
 						{
 							if (BestFit)
 							{
-								lReturn = DataAccess.LookupPricingDimBestFit(PriceCode, PriceGroupID.ToString(), iWidth, iHeight, out c, PriceBookID);
+								lReturn = DataAccess.LookupPricingDimBestFit(PriceCode, PriceGroupID.ToString(), iWidth, iHeight, ref c, PriceBookID);
 							}
 							else
 							{
-								lReturn = DataAccess.LookupPricingDim(PriceCode, PriceGroupID.ToString(), iWidth, iHeight, out c, rorder, PriceBookID);
+								lReturn = DataAccess.LookupPricingDim(PriceCode, PriceGroupID.ToString(), iWidth, iHeight, ref c, rorder, PriceBookID);
 							}
 						}
 					}

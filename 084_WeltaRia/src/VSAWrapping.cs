@@ -481,20 +481,20 @@ namespace WeltaRia
 
 			switch (q.QuestionType)
 			{
-				case QuestionTypes.DOUBLE:
+				case QuestionTypes.FreeNumeric:
 					{
 						TrackQuestionChange(q, 0.0f, q.AnsweredBy);
 					}
 					break;
 
-				case QuestionTypes.STRING:
+				case QuestionTypes.FreeText:
 					{
 						TrackQuestionChange(q, "", q.AnsweredBy);					
 					}
 					break;
 
-				case QuestionTypes.ANSWER:
-				case QuestionTypes.MULTIPLE:
+				case QuestionTypes.MultiChoiceNumeric:
+				case QuestionTypes.MultiChoiceText:
 					{						
 						// See if you can use the current answer
 						if (q.CurrentAnswer != null)

@@ -5,6 +5,8 @@ using System.IO;
 using System.Collections.Generic;
 using System.Xml;
 using ZALDETIA.ApplicationPrefs;
+using clsProxySettings = ZALDETIA.AutoloaderLib.clsProxySettings;
+using NameValue = ZALDETIA.CommonLibrary.NameValue;
 using WeltaRia.WebCommon;
 using System.Data.SqlClient;
 using ZALDETIA.CommonLibrary;

@@ -1,30 +1,20 @@
-// DiscountInfoList: missing from the first commit; written from its callers (QuoteSaveContainer (ClientInformationPassedToConfigurator for DiscountInfo)): the DiscountInfo records, in order.
+// DiscountInfoList: missing from the first commit; written from its callers (QuoteSaveContainer (ClientInformationPassedToConfigurator for DiscountInfo)): the DiscountInfo records, in order, as a clsNamefValueList.
 using System;
-using System.Text;
 using System.Xml;
 
 namespace ZALDETIA.CommonLibrary
 {
-    public class DiscountInfoList : WELLERIABinarySerializationList<DiscountInfo>
+    public class DiscountInfoList : NameValue.clsNamefValueList
     {
-        protected override short BinarySerializeVersion { get { return 1; } }
+        public new DiscountInfo this[int index]
+        {
+            get { return (DiscountInfo)base[index]; }
+            set { base[index] = value; }
+        }
 
         protected override Type ChildObjectType { get { return typeof(DiscountInfo); } }
 
-        public string GetSerialization()
-        {
-            var sb = new StringBuilder();
-            XmlWriter writer = XmlWriter.Create(sb, XmlSettingHelper.GetSettings());
-            writer.WriteStartElement("DiscountInfoList");
-            foreach (DiscountInfo item in this)
-                writer.WriteRaw(item.GetSerialization());
-            writer.WriteEndElement();
-            writer.Flush();
-            writer.Close();
-            return sb.ToString();
-        }
-
-        public void LoadSerialization(string xml)
+        public new void LoadSerialization(string xml)
         {
             XmlDocument doc = new XmlDocument();
             doc.LoadXml(xml);

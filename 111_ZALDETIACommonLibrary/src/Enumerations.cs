@@ -182,7 +182,13 @@ namespace ZALDETIA.CommonLibrary
         SoftStop = 1,
         HardStop = 2,
         DontAllowCertify = 3,
-        DontAllowOrder = 4
+        DontAllowOrder = 4,
+        Hard = HardStop,
+        Stop = 5,
+        Alert = 6,
+        Required = 7,
+        Default = 8,
+        ZeroQuestion = 9
     }
 
     public enum TransactionStatuses
@@ -247,7 +253,8 @@ namespace ZALDETIA.CommonLibrary
     {
         DCP = 0,
         MCP = 1,
-        DMS = 2
+        DMS = 2,
+        Production = 3
     }
 
     public enum UserInfoTabEnum

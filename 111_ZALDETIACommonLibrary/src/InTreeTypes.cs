@@ -3,6 +3,9 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum InTreeTypes
     {
-        RetailProductCategory = 0
+        RetailProductCategory = 0,
+        WindowSet,
+        Question,
+        SeriesFamily
     }
 }

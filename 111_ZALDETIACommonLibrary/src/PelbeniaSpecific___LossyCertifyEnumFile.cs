@@ -303,7 +303,8 @@ namespace ZALDETIA.CommonLibrary
 	public enum LineItemControlViews
 	{
 		Full,
-		Lite
+		Lite,
+		MultiLine
 	}
 
 	public enum LineItemDisplayColumns
@@ -499,7 +500,11 @@ namespace ZALDETIA.CommonLibrary
 		SquareFeet,
 		LinealMeters,
 		LinearlFeet,
-		Hours
+		Hours,
+		Decimal_MM = Metric,
+		Measurement_Up = 4,
+		Measurement_Down = 5,
+		Measurement_Nearest = 6
 	}
 
 	public enum MeasurementTypesFractionTolerance
@@ -507,7 +512,11 @@ namespace ZALDETIA.CommonLibrary
 		Eight,
 		Sixteen,
 		ThirtyTwo,
-		SixtyFour
+		SixtyFour,
+		Eighth = Eight,
+		Sixteenth = Sixteen,
+		ThIrtySecond = ThirtyTwo,
+		SixtyFourth = SixtyFour
 	}
 
 	public enum MessageEncodingType
@@ -1006,7 +1015,14 @@ namespace ZALDETIA.CommonLibrary
 		LockedAdded,
 		LockedRemoved,
 		TooManyAnswersAdded,
-		TooManyAnswersRemoved
+		TooManyAnswersRemoved,
+		AnswerAdded,
+		AnswerDeleted,
+		QuestionHidden,
+		QuestionReset,
+		AvailableAnswerDeleted = AvailableAnswerRemoved,
+		QuestionLocked = LockedAdded,
+		QuestionUnlocked = LockedRemoved
 	}
 
 	public enum PKTypes
@@ -1170,7 +1186,8 @@ namespace ZALDETIA.CommonLibrary
 	public enum PricingVersions
 	{
 		Live,
-		Test
+		Test,
+		Unknown
 	}
 
 	public enum PrintDimensionsType
@@ -1381,7 +1398,8 @@ namespace ZALDETIA.CommonLibrary
 		SetupCharges,
 		ProjectData,
 		CustomOrderVerification,
-		LineItemAdditionalInformation
+		LineItemAdditionalInformation,
+		Quote
 	}
 
 	public enum QuoteTaskPriorities

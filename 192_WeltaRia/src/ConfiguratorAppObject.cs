@@ -1,7 +1,5 @@
 using System;
-using ZALDETIA.Services;
 using ZALDETIA.User;
-using ZALDETIA.Packaging;
 
 using PP = WeltaRia.ParadigmPlusAppConfig;
 

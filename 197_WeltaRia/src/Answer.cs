@@ -299,7 +299,7 @@ namespace WeltaRia
 
         /// <summary>
         /// A null or empty DefaultAnswer never matches. Question types other than MultiChoiceText
-        /// and Numeric always return false.
+        /// and MultiChoiceNumeric always return false.
         /// </summary>
         public bool IsDefaultAnswer(string DefaultAnswer, QuestionTypes QuestionType)
         {
@@ -319,7 +319,7 @@ namespace WeltaRia
                         bIsDefault = BackendName == DefaultAnswer;
                     }
                 }
-                else if (QuestionType == QuestionTypes.Numeric)
+                else if (QuestionType == QuestionTypes.MultiChoiceNumeric)
                 {
                     float fDefault;
                     //boolean and is shortcircuited

@@ -18,12 +18,12 @@ namespace WeltaRia
             : base(collection) { }
 
         /// <summary>
-        /// Add expects a group name string and wraps it in a new BOMGroup; passing a BOMGroup or
-        /// any non-string here throws InvalidCastException.
+        /// Add takes a group name string and wraps it in a new BOMGroup, or a BOMGroup itself (a
+        /// window merges its grille pattern's groups so); anything else throws InvalidCastException.
         /// </summary>
         public override int Add(object Value)
         {
-            BOMGroup bg = new BOMGroup((string)Value);
+            BOMGroup bg = Value as BOMGroup ?? new BOMGroup((string)Value);
             return base.Add(bg);
         }
         

@@ -2,7 +2,6 @@ namespace WeltaRia
 {
 	using System;
 	using System.Collections;
-	using WeltaRia.Controls.Chart;
 
 	/// <summary>
 	/// Summary description for TipToTipTypesWrapper.

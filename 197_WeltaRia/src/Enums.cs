@@ -1,12 +1,10 @@
 using System;
 using System.Windows.Controls;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.RenderingEngine.Interface;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Windows.Media.Imaging;
 using System.ComponentModel;
-using WeltaRia.Nomenclature;
 using WeltaRia.BillOfMaterials;
 
 namespace WeltaRia
@@ -20,6 +18,8 @@ namespace WeltaRia
         Preferences,
         GlobalChanges,
         Standard,
+        System, Mirroring, Unknown, Individual, Default, None, BACKEND,
+        Custom
     }
 
     public enum AssemblyTypes
@@ -29,6 +29,7 @@ namespace WeltaRia
         SashOnly,
         GlassOnly,
         ScreenOnly,
+        None
     }
     
     public enum AttributesTableFormat
@@ -63,6 +64,11 @@ namespace WeltaRia
     {
         Original,
         AddSideBySide,
+        None,
+        GroupedPositions,
+        MulledOnly,
+        StartYsDoneWithDrawMeCalls,
+        ShelfPosition
     }
 
     public enum CommonLock
@@ -70,6 +76,7 @@ namespace WeltaRia
         Locked,
         Unlocked,
         CheckWindowQuestions,
+        Default
     }
 
     public enum CommonLogicValues
@@ -78,6 +85,7 @@ namespace WeltaRia
         VisibleOnOne,
         AlwaysDisplay,
         NeverDisplay,
+        None
     }
 
     public enum CompiledPKDLLTypes
@@ -162,6 +170,9 @@ namespace WeltaRia
         Left,
         Right,
         NotSupported,
+        DoNotChange,
+        Exterior,
+        Interior
     }
 
     /// <summary>
@@ -189,6 +200,7 @@ namespace WeltaRia
         Solid,
         None,
         SolidNoBorder,
+        FILLED, HOLLOW, SOLIDHATCH
     }
 
     public enum GrilleBarTypes
@@ -199,6 +211,15 @@ namespace WeltaRia
         Radius,
         Hub,
         Surround,
+        LineLeft, LineRight, Concentric, POLYGON,
+        Left,
+        Maximum,
+        Modular,
+        Single,
+        Sticking,
+        StraightLine,
+        Top,
+        Trapezoid
     }
 
     public enum GrilleQuestionType
@@ -381,6 +402,8 @@ namespace WeltaRia
         Columns,
         Rows,
         Custom,
+        Matrix,
+        Stitched
     }
 
     public enum LookStatusFlag
@@ -388,6 +411,7 @@ namespace WeltaRia
         NoAction,
         ApplyRecommendation,
         FillLook,
+        BaseLookRatiosChanged
     }
     
     public enum MeasurementTypes
@@ -434,13 +458,22 @@ namespace WeltaRia
         WidthRatio,
         HeightRatio,
         StandardSizeRecommendation,
+        FabricWidth,
+        HasPercentage,
+        Lookup,
+        Normal,
+        Scalable,
+        SpecialShapeCornerMullFractional,
+        horzmisc,
+        sill
     }
 
     public enum MirrorMullTypes
     {
         No,
         Yes,
-        NotSpecified
+        NotSpecified,
+        Always, UserChooses
     }
 
     public enum MullCustomAnswer
@@ -454,6 +487,7 @@ namespace WeltaRia
     {
         Vertical,
         Horizontal,
+        Undefined
     }
 
     /// <summary>
@@ -465,6 +499,9 @@ namespace WeltaRia
         FreeNumeric = 1,
         MultiChoiceAndFree = 2,
         Locked = 3,
+        Classic, NTypes,
+        Answered,
+        Best
     }
 
     /// <summary>
@@ -476,6 +513,19 @@ namespace WeltaRia
         FactoryMull = 1,
         FieldMull = 2,
         CommonFrame = 3,
+        Horizontal, None, Custom,
+        CornerMull,
+        Groove,
+        Joint,
+        LeftMull,
+        MedianMull,
+        PostMull,
+        PreMull,
+        RightMull,
+        Structural,
+        Sash,
+        Vertical,
+        Wrap
     }
 
     /// <summary>
@@ -501,6 +551,9 @@ namespace WeltaRia
         AddSideBySide = 3,
         SunRoom = 4,
         StainedGlass = 5,
+        Solar,
+        Intelligent,
+        PKManaged
     }
 
     public enum NomenclatureRoles
@@ -509,6 +562,7 @@ namespace WeltaRia
         Assessment,
         GuidedProductSelection,
         View,
+        MullType1
     }
         
     public enum PKConversionErrorLevels
@@ -516,6 +570,11 @@ namespace WeltaRia
         Error,
         Warning,
         FatalError,
+        Unit,
+        Information,
+        NoDefaultAnswer,
+        RemovedAnswer,
+        RequiresInput
     }
     
     public enum PKConversionErrorsType
@@ -527,6 +586,9 @@ namespace WeltaRia
         LayoutQuestion,
         LayoutQuestionAnswer,
         QuestionGroup,
+        AnswerRemoved, QuestionRemoved,
+        Mull,
+        QuestionAdded
     }
 
     public enum PKDataMethods
@@ -574,6 +636,7 @@ namespace WeltaRia
         SubUnit,
         Sash,
         Windowset,
+        Mull, SplitSash, GrilleApplication
     }
     
     /// <summary>
@@ -582,7 +645,8 @@ namespace WeltaRia
     /// </summary>
     public enum ProductConfigurations
     {
-        Standard, Bay, Bow, Transom, SingleSidelite, DoubleSidelite, GardenWindow, Stack, SkyWall, CommonFrame, CornerUnit
+        Standard, Bay, Bow, Transom, SingleSidelite, DoubleSidelite, GardenWindow, Stack, SkyWall, CommonFrame, CornerUnit,
+        NotSpecified = -1
     }
 
     /// <summary>
@@ -849,6 +913,8 @@ namespace WeltaRia
         OneWide,
         MatchLowerUnit,
         Custom,
+        CenterDualMullWithOneWindow,
+        Stacked
     }
     
     public enum StandardSizeRecommendationAwardTypes
@@ -898,6 +964,8 @@ namespace WeltaRia
         TipToTipLayer = 14,
         Panel = 15,
         Insert = 16,
+        Normal, None,
+        SubUnit
     }
 
     /// <summary>
@@ -944,6 +1012,7 @@ namespace WeltaRia
         Custom1 = 11,
         Custom2 = 12,
         CallSize = 13,
+        None
     }
 
 

@@ -2,8 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Xml;
-using WeltaRia.WebReferences;
-using ZALDETIA.CommonLibrary.DataTypes;
 using System.Globalization;
 
 namespace WeltaRia

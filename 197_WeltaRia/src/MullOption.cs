@@ -4,7 +4,6 @@ using System.Drawing.Drawing2D;
 
 using ZALDETIA.CommonLibrary; 
 using ZALDETIA.CommonLibrary.ProductGroups;
-using ZALDETIA.CommonLibrary.Util.PriceParser;
 
 
 namespace WeltaRia

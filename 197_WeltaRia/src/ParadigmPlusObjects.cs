@@ -85,7 +85,7 @@ namespace WeltaRia
 
 namespace WeltaRia
 {
-    public class GrilleQuestionGroup : ZALDETIA.CommonLibrary.IInfoLinkEntity
+    public class GrilleQuestionGroup : IInfoLinkEntity
     {
         private string m_sDisplayName;
         private string m_sBackendName;
@@ -348,7 +348,7 @@ namespace WeltaRia
 
 namespace WeltaRia
 {
-    public class GrilleQuestion : ZALDETIA.CommonLibrary.IInfoLinkEntity
+    public class GrilleQuestion : IInfoLinkEntity
     {
         private string m_sDisplayName;
         private string m_sBackendName;

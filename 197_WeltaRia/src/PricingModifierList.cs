@@ -20,6 +20,9 @@ namespace WeltaRia
 
 		public PricingModifierList(ICollection collection) : base(collection) { }
 
+		/// <summary>Set when the window's history data changes, so the modifiers are recalculated (Window).</summary>
+		public bool PricingModifiersDirty { get; set; }
+
 		public new clsNameValueVisible this[int indexin]
 		{
 			get

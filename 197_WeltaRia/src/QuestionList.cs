@@ -70,7 +70,7 @@ namespace WeltaRia
                 QuestionList toreturn = new QuestionList();
                 foreach (Question oQuestion in this)
                 {
-                    if (oQuestion.QuestionType == QuestionTypes.Standard || oQuestion.QuestionType == QuestionTypes.MultiChoiceText)
+                    if (oQuestion.QuestionType == QuestionTypes.MultiChoiceNumeric || oQuestion.QuestionType == QuestionTypes.MultiChoiceText)
                     {
                         if (!oQuestion.IsAssignedAnswerValid())
                         {

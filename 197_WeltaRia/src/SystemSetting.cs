@@ -1,7 +1,6 @@
 namespace WeltaRia
 {
     using System;
-    using Controls.Chart;
 
     /// <summary>
     /// A "Table" of ParadigmPlus System settings (Bullet side etc).

@@ -38,7 +38,8 @@ namespace WeltaRia
         /// <summary>
         /// Designates this window object as a template for a subunit shape within a composite base product type
         /// </summary>
-        SubUnitTemplate
+        SubUnitTemplate,
+        Modular
     }
     #endregion
 }

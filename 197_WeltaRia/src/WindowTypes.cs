@@ -75,7 +75,11 @@ namespace WeltaRia
         /// Last member and highest value. A new shape goes after this one so that no existing value
         /// changes.
         /// </summary>
-        QuarterOvalRaceTrack
+        QuarterOvalRaceTrack,
+        HCenter,
+        Saddle,
+        Transom,
+        VCenter
     }
     #endregion
 }

@@ -10,7 +10,9 @@ namespace WeltaRia.Data
 
         Remote,
         
-        Mixed
+        Mixed,
+
+        None
     }
 
     public enum EdgeInterpolation
@@ -20,6 +22,8 @@ namespace WeltaRia.Data
         InterpolateLowerMaxValueUpper,
 
         MaxValueLowerAndUpper,
+
+        NoEdgeInterpolation
     }
 
     public enum DeferredConversion

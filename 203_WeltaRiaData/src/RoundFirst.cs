@@ -19,5 +19,8 @@ namespace WeltaRia.Data
 
 	/// <summary>Applies the rounding logic from a return of RoundHeight and RoundWidth, respectively.</summary>
 	InterpolateAll = 4,
+
+	/// <summary>No rounding is requested before the lookup.</summary>
+	None = 5,
 	}
 }

@@ -2,9 +2,12 @@
 // library call: a SOAP 1.1 responder on a local address that answers from the files of a server folder.
 //   mono AutoloaderServices.exe http://127.0.0.1:8731/ SERVERFOLDER
 // Served: IsAlive, InitializeVersioning, AuthenticateUserSimple, IsLoggedInRemotely, GetRequiredDotNetVersions,
-// CanAutoloaderDownload, GetServerManifestForUser, GetListOfAutoloaderFilesWithVersions, GetApplicationName. SERVERFOLDER/users.txt: one "name password" a line; DotNetVersions.xml (optional): the .NET
+// CanAutoloaderDownload, GetServerManifestForUser, GetListOfAutoloaderFilesWithVersions, GetApplicationName,
+// GetReportingDBVersionAndPKVendors. SERVERFOLDER/users.txt: one "name password" a line; DotNetVersions.xml (optional): the .NET
 // versions the server requires; release/: the files of the current release; autoloaderfiles.txt (optional): those of
-// them that make up the Autoloader, one a line; a file named "updating" there: the server is being updated and allows no downloads.
+// them that make up the Autoloader, one a line; reportingversion.txt and pkvendors.txt (optional): the reporting
+// database's version and the PK vendors' names, one a line; configurators.txt (optional): the configurators, one a
+// line, its 8 fields (id, name, version id, version, working path, PK version, secondary name and class) split by '|'; a file named "updating" there: the server is being updated and allows no downloads.
 // Each request is logged to stdout; a method it does not serve gets a SOAP fault.
 using System;
 using System.Collections.Generic;
@@ -55,9 +58,9 @@ namespace AutoloaderServices
             Func<Dictionary<string, string>, object[]> fnHandler;
             if (Handlers.TryGetValue(sMethod, out fnHandler))
             {
-                // The first value is the method's result, then name/value pairs of its ref and out parameters.
+                // The first value is the method's result (null for a void one), then name/value pairs of its ref and out parameters.
                 object[] aValues = fnHandler(oArgs);
-                oBody = new XElement(Tns + (sMethod + "Response"), new XElement(Tns + (sMethod + "Result"), Text(aValues[0])));
+                oBody = new XElement(Tns + (sMethod + "Response"), aValues[0] == null ? null : new XElement(Tns + (sMethod + "Result"), Text(aValues[0])));
                 for (int i = 1; i < aValues.Length; i += 2)
                 {
                     string[] aList = aValues[i + 1] as string[];
@@ -93,10 +96,13 @@ namespace AutoloaderServices
             { "IsLoggedInRemotely", a => new object[] { s_sCallSession != null && s_oSessions.Contains(s_sCallSession) } },
             { "GetServerManifestForUser", a => new object[] { "Success", "xmlApplications", ApplicationList() } },
             { "GetListOfAutoloaderFilesWithVersions", a => {
-                string[] aNames = ServerData("autoloaderfiles.txt", "").Split(new[] { '\n', '\r' }, StringSplitOptions.RemoveEmptyEntries);
+                string[] aNames = Lines("autoloaderfiles.txt");
                 return new object[] { "Success", "AutoloaderFiles", aNames, "Versions", aNames.Select(n => Hash(Path.Combine(s_sFolder, "release", n.TrimStart('\\').Replace('\\', '/')))).ToArray() }; } },
             { "GetApplicationName", a => new object[] { "Success", "applicationName", "Centerpoint" } },
             { "CanAutoloaderDownload", a => new object[] { !File.Exists(Path.Combine(s_sFolder, "updating")) } },
+            { "GetReportingDBVersionAndPKVendors", a => new object[] { null, "returnCodeReporting", "Success", "reportingVersion", ServerData("reportingversion.txt", "0").Trim(),
+                "returnCodeVendor", "Success", "vendorBackendNames", Lines("pkvendors.txt") } },
+            { "GetServerConfigurators", a => new object[] { "Success", "data", Lines("configurators.txt").SelectMany(l => l.Split('|')).ToArray() } },
             { "GetRequiredDotNetVersions", a => new object[] { "Success", "VersionData", ServerData("DotNetVersions.xml", "<DotNetVersionDataList />") } },
         };
 
@@ -105,6 +111,11 @@ namespace AutoloaderServices
         {
             string sPath = Path.Combine(s_sFolder, sFile);
             return File.Exists(sPath) ? File.ReadAllText(sPath) : sEmpty;
+        }
+
+        private static string[] Lines(string sFile)
+        {
+            return ServerData(sFile, "").Split(new[] { '\n', '\r' }, StringSplitOptions.RemoveEmptyEntries);
         }
 
         /// <summary>

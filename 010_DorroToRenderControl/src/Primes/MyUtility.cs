@@ -107,7 +107,7 @@ namespace DorroTo.RenderControl.Primes
         /// Reads an attribute by position, not by name; the node must have more than Count
         /// attributes.
         /// </summary>
-        public static string GetAttrValue(XmlNode node, int Count)
+        public static string GetAttrValue(XmlNode node, int Count = 0)
         {
             return node.Attributes.Item(Count).Value;
         }

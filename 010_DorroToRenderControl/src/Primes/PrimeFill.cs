@@ -8,6 +8,10 @@ namespace DorroTo.RenderControl.Primes {
         Window,
         Grille,
         SolidGrille,
-        Dotted
+        Dotted,
+        GrilleBarFill = Grille,
+        GrilleBarSolidHatch = SolidGrille,
+        nullBrush = None,
+        PrimeFill_0_SELECT_COLOR = None
     }
 }

@@ -1,4 +1,4 @@
-// The intersection, on-arc, extension and closed-area helpers of PrimeHelper that its other pieces call
+// The intersection, on-arc, extension, gap-closing and closed-area helpers of PrimeHelper that its other pieces call
 // (missing from the first commit). Arc angles are raw degrees, counter-clockwise from +X.
 // IntersectPoint: OnOne = only p1 is a crossing, OnTwo = only p2, OnBoth = p1 and p2, None = no crossing.
 using System;
@@ -113,13 +113,14 @@ namespace DorroTo.RenderControl.Primes
             return on1 ? (on2 ? IntersectPoint.OnBoth : IntersectPoint.OnOne) : (on2 ? IntersectPoint.OnTwo : IntersectPoint.None);
         }
 
-        private static bool IsPointOnLine(DrawLine oLine, PointF p, float fTolerance)
+        /// <summary>Whether p lies within fTolerance of the line, between (within fTolerance of) its ends.</summary>
+        public static bool IsPointOnLine(DrawLine oLine, PointF p, float fTolerance)
         {
             double dx = oLine.X2 - oLine.X1, dy = oLine.Y2 - oLine.Y1;
             double len2 = dx * dx + dy * dy;
             double t = ((p.X - oLine.X1) * dx + (p.Y - oLine.Y1) * dy) / len2;
             double tol = fTolerance / Math.Sqrt(len2);
-            return t >= -tol && t <= 1 + tol;
+            return t >= -tol && t <= 1 + tol && Math.Abs((p.X - oLine.X1) * dy - (p.Y - oLine.Y1) * dx) / Math.Sqrt(len2) <= fTolerance;
         }
 
         public static bool IsPointOnArc(DrawArc oArc, PointF p, out float angle)
@@ -170,6 +171,66 @@ namespace DorroTo.RenderControl.Primes
                 oLine.Y1 = (float)(oLine.Y1 - uy * Distance);
             }
             oLine.Length = oLine.CalculateLength();
+        }
+
+        /// <summary>Lengthens every line of the list by Distance at both its ends.</summary>
+        public static void ExtendPrimes(ref ArrayList alPrimes, float Distance)
+        {
+            for (int i = 0; i < alPrimes.Count; i++)
+            {
+                object oPrime = alPrimes[i];
+                ExtendPrimeBy(ref oPrime, 0, Distance);
+            }
+        }
+
+        /// <summary>
+        /// Closes the gaps between the primes' ends: a line's end that lies inside Limits and within Tolerance of
+        /// another line's or arc's end is moved onto that end (arcs keep theirs).
+        /// </summary>
+        public static void CloseGapOnPrimes2(ref ArrayList alPrimes, RectangleF Limits, float Tolerance)
+        {
+            for (int i = 0; i < alPrimes.Count; i++)
+            {
+                DrawLine oLine = alPrimes[i] as DrawLine;
+                if (oLine == null)
+                    continue;
+                for (int end = 1; end <= 2; end++)
+                {
+                    PointF p = end == 1 ? new PointF(oLine.X1, oLine.Y1) : new PointF(oLine.X2, oLine.Y2);
+                    if (!LimitsContains(p, true, Limits, Tolerance))
+                        continue;
+                    PointF? pNearest = null;
+                    double dBest = Tolerance;
+                    for (int j = 0; j < alPrimes.Count; j++)
+                    {
+                        IDrawItems oOther = alPrimes[j] as IDrawItems;
+                        if (j == i || !(oOther is DrawLine || oOther is DrawArc))
+                            continue;
+                        foreach (PointF q in new[] { new PointF(oOther.X1, oOther.Y1), new PointF(oOther.X2, oOther.Y2) })
+                        {
+                            double d = GetDistanceBetweenPoints(p.X, p.Y, q.X, q.Y);
+                            if (d > 0 && d <= dBest)
+                            {
+                                dBest = d;
+                                pNearest = q;
+                            }
+                        }
+                    }
+                    if (pNearest == null)
+                        continue;
+                    if (end == 1)
+                    {
+                        oLine.X1 = pNearest.Value.X;
+                        oLine.Y1 = pNearest.Value.Y;
+                    }
+                    else
+                    {
+                        oLine.X2 = pNearest.Value.X;
+                        oLine.Y2 = pNearest.Value.Y;
+                    }
+                }
+                oLine.Length = oLine.CalculateLength();
+            }
         }
 
         /// <summary>

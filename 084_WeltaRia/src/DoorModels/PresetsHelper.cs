@@ -84,13 +84,13 @@ namespace WeltaRia.DoorModels
             {
                 switch (preset.Level)
                 {
-                case PresetQuestionLevels.Window:
+                case PresetQuestionLevels.WindowQuestion:
                     results.Add(ProcessPresetForWindowQuestion(preset, settings, units));
                     break;
-                case PresetQuestionLevels.Dimension:
+                case PresetQuestionLevels.WindowDimension:
                     results.Add(ProcessPresetForWindowDimension(preset, settings, units));
                     break;
-                case PresetQuestionLevels.Wrapping:
+                case PresetQuestionLevels.WrappingQuestion:
                     results.Add(ProcessPresetForWrappingQuestion(preset, settings, wraps));
                     break;
                 case PresetQuestionLevels.GrilleType:
@@ -99,11 +99,11 @@ namespace WeltaRia.DoorModels
                 case PresetQuestionLevels.GrillePattern:
                     results.Add(ProcessPresetForGrilleTypeOrPattern(preset, settings, grilleUnits, true));
                     break;
-                case PresetQuestionLevels.Grille:
+                case PresetQuestionLevels.GrilleAppQuestion:
                     results.Add(ProcessPresetForGrilleAppQuestion(preset, settings, grilleUnits));
                     break;
                 // The empty result leaves all the counts at their defaults and changes nothing.
-                case PresetQuestionLevels.NA:
+                case PresetQuestionLevels.NotSet:
                 default:
                     results.Add(new PresetProcessingSingleResult(preset));
                     break;
@@ -122,7 +122,7 @@ namespace WeltaRia.DoorModels
             {
                 // Each single-level entry point skips presets of other levels, so it can return
                 // fewer results than the number of presets passed in.
-                if (preset.Level != PresetQuestionLevels.Window) continue;
+                if (preset.Level != PresetQuestionLevels.WindowQuestion) continue;
                 results.Add(ProcessPresetForWindowQuestion(preset, settings, units));
             }
 
@@ -136,7 +136,7 @@ namespace WeltaRia.DoorModels
 
             foreach (Preset preset in presets)
             {
-                if (preset.Level != PresetQuestionLevels.Dimension) continue;
+                if (preset.Level != PresetQuestionLevels.WindowDimension) continue;
                 results.Add(ProcessPresetForWindowDimension(preset, settings, units));
             }
 
@@ -166,7 +166,7 @@ namespace WeltaRia.DoorModels
 
             foreach (Preset preset in presets)
             {
-                if (preset.Level != PresetQuestionLevels.Grille) continue;
+                if (preset.Level != PresetQuestionLevels.GrilleAppQuestion) continue;
                 results.Add(ProcessPresetForGrilleAppQuestion(preset, settings, grilleUnits));
             }
 
@@ -180,7 +180,7 @@ namespace WeltaRia.DoorModels
 
             foreach (Preset preset in presets)
             {
-                if (preset.Level != PresetQuestionLevels.Wrapping) continue;
+                if (preset.Level != PresetQuestionLevels.WrappingQuestion) continue;
                 results.Add(ProcessPresetForWrappingQuestion(preset, settings, wraps));
             }
 
@@ -487,8 +487,8 @@ namespace WeltaRia.DoorModels
 
             switch (question.QuestionType)
             {
-            case DPWd.QuestionTypes.SingleSelect:
-            case DPWd.QuestionTypes.MultiSelect:
+            case DPWd.QuestionTypes.MultiChoiceNumeric:
+            case DPWd.QuestionTypes.MultiChoiceText:
                 // If the preset answer name is not among the question's answers, the indexer
                 // result is null and the preset is refused. ApplyPresetCurrentAnswer relies on
                 // this check having passed.
@@ -497,7 +497,7 @@ namespace WeltaRia.DoorModels
                 if (!settings.IgnoreAnswerVisibility && !answerToUse.Visible) return false;
                 break;
 
-            case DPWd.QuestionTypes.FreeInput:
+            case DPWd.QuestionTypes.FreeNumeric:
                 // A FreeInput question needs a numeric preset value, and NaN stands for no value.
                 if (float.IsNaN(preset.AnswerFloatValue)) return false;
                 break;
@@ -545,7 +545,7 @@ namespace WeltaRia.DoorModels
             // With SetCurrentFreeTextOnly, only FreeInput and FreeText questions are written;
             // select questions are left as they are.
             if (settings.Actions.HasFlag(PresetProcessingActions.SetCurrentFreeTextOnly) &&
-                (question.QuestionType == DPWd.QuestionTypes.FreeInput || question.QuestionType == DPWd.QuestionTypes.FreeText))
+                (question.QuestionType == DPWd.QuestionTypes.FreeNumeric || question.QuestionType == DPWd.QuestionTypes.FreeText))
                 return true;
             return false;
         }
@@ -637,7 +637,7 @@ namespace WeltaRia.DoorModels
                 // grille layout: dimensions, grille type and grille pattern.
                 switch (preset.Level)
                 {
-                case PresetQuestionLevels.Dimension:
+                case PresetQuestionLevels.WindowDimension:
                 case PresetQuestionLevels.GrilleType:
                 case PresetQuestionLevels.GrillePattern:
                     LoadTruncations = true;
@@ -660,8 +660,8 @@ namespace WeltaRia.DoorModels
         {
             switch (question.QuestionType)
             {
-            case DPWd.QuestionTypes.SingleSelect:
-            case DPWd.QuestionTypes.MultiSelect:
+            case DPWd.QuestionTypes.MultiChoiceNumeric:
+            case DPWd.QuestionTypes.MultiChoiceText:
                 DPWd.Answer answerToUse = question.Answers[preset.AnswerValue];
                 // RunQuestionChange routes the change through the unit's tracking, so dependent
                 // logic runs. Otherwise the value and AnsweredBy are set directly, without that
@@ -675,7 +675,7 @@ namespace WeltaRia.DoorModels
                 }
                 break;
 
-            case DPWd.QuestionTypes.FreeInput:
+            case DPWd.QuestionTypes.FreeNumeric:
                 if (settings.RunQuestionChange)
                     unit.TrackQuestionChange(question, preset.AnswerFloatValue, settings.AnsweredBy);
                 else
@@ -701,8 +701,8 @@ namespace WeltaRia.DoorModels
         {
             switch (question.QuestionType)
             {
-            case DPWd.QuestionTypes.SingleSelect:
-            case DPWd.QuestionTypes.MultiSelect:
+            case DPWd.QuestionTypes.MultiChoiceNumeric:
+            case DPWd.QuestionTypes.MultiChoiceText:
                 DPWd.Answer answerToUse = question.Answers[preset.AnswerValue];
                 if (settings.RunQuestionChange)
                     unit.TrackDimensionChange(question, answerToUse, settings.AnsweredBy);
@@ -713,7 +713,7 @@ namespace WeltaRia.DoorModels
                 }
                 break;
 
-            case DPWd.QuestionTypes.FreeInput:
+            case DPWd.QuestionTypes.FreeNumeric:
                 if (settings.RunQuestionChange)
                     unit.TrackDimensionChange(question, preset.AnswerFloatValue, settings.AnsweredBy);
                 else
@@ -752,11 +752,11 @@ namespace WeltaRia.DoorModels
         {
             switch (question.QuestionType)
             {
-            case DPWd.QuestionTypes.SingleSelect:
-            case DPWd.QuestionTypes.MultiSelect:
+            case DPWd.QuestionTypes.MultiChoiceNumeric:
+            case DPWd.QuestionTypes.MultiChoiceText:
                 return string.Equals(preset.AnswerValue, question.CurrentAnswerBackendName);
 
-            case DPWd.QuestionTypes.FreeInput:
+            case DPWd.QuestionTypes.FreeNumeric:
                 // The float comparison is exact, so values that differ by rounding are treated as
                 // different and will be rewritten.
                 return preset.AnswerFloatValue.Equals(question.CurrentFloatValue);
@@ -772,11 +772,11 @@ namespace WeltaRia.DoorModels
         {
             switch (question.QuestionType)
             {
-            case DPWd.QuestionTypes.SingleSelect:
-            case DPWd.QuestionTypes.MultiSelect:
+            case DPWd.QuestionTypes.MultiChoiceNumeric:
+            case DPWd.QuestionTypes.MultiChoiceText:
                 return string.Equals(preset.AnswerValue, question.CurrentAnswerBackendName);
 
-            case DPWd.QuestionTypes.FreeInput:
+            case DPWd.QuestionTypes.FreeNumeric:
                 return preset.AnswerFloatValue.Equals(question.Value);
             }
 

@@ -6,7 +6,9 @@ namespace ZALDETIA.CommonLibrary.ConfiguratorAndEditor
     public enum TranslationTableDatabase
     {
         ParadigmPlus,
-        CenterPoint
+        CenterPoint,
+        FENMERO = CenterPoint,
+        Pk = ParadigmPlus
     }
 
     /// <summary>

@@ -62,5 +62,6 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 		AssessmentLoadConfigurator,  // Times the configurator is indirectly launched to adjust for an assessment question change
 		AssessmentQuestionChange, /// <summary>Times questions in the role-based assessment change</summary>
 		BuildMoreLinesCreated, // Number of times import code is called
+		BOMCalculation_Single,
 	}
 }

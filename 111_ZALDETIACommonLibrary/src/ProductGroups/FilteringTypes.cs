@@ -8,6 +8,15 @@ namespace ZALDETIA.CommonLibrary.ProductGroups
 		NotFiltered,
 		FilteredBecauseOfProductGroupDates,
 		RemovedByCentralizedProductRules,
-		ShowedByCentralizedProductRules
+		ShowedByCentralizedProductRules,
+		Expression,
+		CategoryGroup,
+		AvailabilityProductGroup,
+		HideOnePlus,
+		FormulaFiltered,
+		UnconditionallyVisible,
+		None = NotFiltered,
+		NoImpact = NotFiltered,
+		NonFiltered = NotFiltered
 	}
 }

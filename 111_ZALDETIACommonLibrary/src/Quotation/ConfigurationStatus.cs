@@ -3,6 +3,7 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum ConfigurationStatus
     {
-        None = 0
+        None = 0,
+        Opened
     }
 }

@@ -8,6 +8,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		NotInstallable,
 		Installable,
 		IsInstallaLine,
-		InstallableAlternate
+		InstallableAlternate,
+		NotSet
 	}
 }

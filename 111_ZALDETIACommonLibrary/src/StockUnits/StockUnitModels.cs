@@ -12,7 +12,14 @@ namespace ZALDETIA.CommonLibrary.StockUnits
         PartBasics,
         WindowSetBasics,
         WindowDetails,
-        Custom
+        Custom,
+        ADPRules,
+        Explicit,
+        DynamicTreeSerialized,
+        LocationBasedNoParams,
+        LocationBasedWithParams,
+        HashWithoutSubUnitsAndRecommendationDetails,
+        ByProducts
     }
 
     public enum StockUnitPriceModActions

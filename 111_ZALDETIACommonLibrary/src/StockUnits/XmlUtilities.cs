@@ -31,7 +31,7 @@ namespace ZALDETIA.CommonLibrary
         }
 
         /// <summary>The value of the attribute at Index, or an empty string when there are fewer attributes.</summary>
-        public static string GetAttrValue(XmlNode Node, int Index)
+        public static string GetAttrValue(XmlNode Node, int Index = 0)
         {
             return Node.Attributes.Count > Index ? Node.Attributes[Index].Value : string.Empty;
         }

@@ -119,7 +119,19 @@ namespace WeltaRia
         ProductListTileOrderPerList = 109,
         RemoveUnusedTablesIn3045 = 110,
         BomTemplateIDs = 111,
-        ProductFilterLevel = 112
+        ProductFilterLevel = 112,
+        NotLoaded = NotSet,
+        SchemaVersion01 = Initial,
+        SchemaVersion49 = 49,
+        SchemaVersion56 = 56,
+        SchemaVersion70 = 70,
+        SchemaVersion74 = 74,
+        SchemaVersion82 = 82,
+        SchemaVersion95 = 95,
+        SchemaVersion99 = 99,
+        SchemaVersion100 = 100,
+        SchemaVersion101 = 101,
+        SchemaVersion108 = 108
     }
 
     /// <summary>
@@ -132,14 +144,20 @@ namespace WeltaRia
         StandardLimitation = 2,
         SoftWarning = 3,
         UnitIsComplete = 4,
-        MullAssessment = 5
+        MullAssessment = 5,
+        CannotBuild = 6,
+        Error = 7,
+        Fatal = 8,
+        MustCreateBackOrder = 9,
+        Information = 10
     }
 
     public enum LimitationSources
     {
         Question = 0,
         Dimension = 1,
-        Other = 2
+        Other = 2,
+        Dimensions = Dimension
     }
 
     /// <summary>
@@ -155,7 +173,8 @@ namespace WeltaRia
         MulledGroup = 5,
         GrillePattern = 6,
         GrilleApplication = 7,
-        Configuration = 8
+        Configuration = 8,
+        SingleValue = 9
     }
 
     /// <summary>

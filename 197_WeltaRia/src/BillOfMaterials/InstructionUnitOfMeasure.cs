@@ -1,4 +1,4 @@
-using ZALDETIA.CommonLibrary.GeneralMath;
+using static ZALDETIA.CommonLibrary.GeneralMath;
 
 namespace WeltaRia.BillOfMaterials
 {

@@ -1,0 +1,32 @@
+using System.Collections.Generic;
+using System.Collections.ObjectModel;
+
+namespace WeltaRia
+{
+    /// <summary>
+    /// The call-size grid: width and height headers and one cell per width/height pair.
+    /// </summary>
+    public class AnswerGrid : IAnswerGrid<AnswerGridCell, AnswerGridHeader>
+    {
+        public List<AnswerGridHeader> Widths { get; set; } = new List<AnswerGridHeader>();
+        public List<AnswerGridHeader> Heights { get; set; } = new List<AnswerGridHeader>();
+        public AnswerGridHeader Header { get; set; } = new AnswerGridHeader();
+        public string WidthsHeader { get; set; }
+        public string HeightsHeader { get; set; }
+        public List<List<AnswerGridCell>> Answers { get; set; } = new List<List<AnswerGridCell>>();
+    }
+
+    /// <summary>The lines of text of a grid header.</summary>
+    public class AnswerGridHeader : ObservableCollection<string>
+    {
+    }
+
+    public class AnswerGridCell : IAnswerGridCell
+    {
+        public double ImageWidth { get; set; }
+        public double ImageHeight { get; set; }
+        public string DisplayText { get; set; }
+        public WindowCallSizeAnswer CallSizeAnswer { get; set; }
+        public string ImageName { get; set; }
+    }
+}

@@ -1,0 +1,102 @@
+using System;
+using System.Collections;
+using ZALDETIA.CommonLibrary;
+
+namespace WeltaRia
+{
+    /// <summary>
+    /// Typed list of Dimension objects (a window's, windowset's or group's dimensions), kept like QuestionList.
+    /// </summary>
+    public class DimensionList : ParadigmPlusArrayList
+    {
+        public DimensionList() : base() { }
+        public DimensionList(int capacity) : base(capacity) { }
+        public DimensionList(ICollection collection) : base(collection) { }
+
+        public new Dimension this[int index]
+        {
+            get { return (Dimension)base[index]; }
+            set { base[index] = value; }
+        }
+
+        public Dimension this[Guid ID]
+        {
+            get
+            {
+                foreach (Dimension dimension in this)
+                    if (dimension.DimensionID == ID)
+                        return dimension;
+                return null;
+            }
+        }
+
+        /// <summary>The first dimension of that backend name, or null.</summary>
+        public Dimension this[string backendName]
+        {
+            get
+            {
+                foreach (Dimension dimension in this)
+                    if (dimension.BackendName == backendName)
+                        return dimension;
+                return null;
+            }
+        }
+
+        /// <summary>The first dimension of that measurement type, or null.</summary>
+        public Dimension FindByType(MeasurementTypes measurementType)
+        {
+            foreach (Dimension dimension in this)
+                if (dimension.MeasurementKind == measurementType)
+                    return dimension;
+            return null;
+        }
+
+        public StopTypeEnum GetStopType()
+        {
+            StopTypeEnum eStopType = StopTypeEnum.None;
+            foreach (Dimension dimension in this)
+                eStopType = CommonFunctions.GetStricterStopType(eStopType, dimension.StopType);
+            return eStopType;
+        }
+
+        /// <summary>Adds their dimensions not held here; one held under the same ID gets their answers merged in.</summary>
+        public void Merge(DimensionList them)
+        {
+            if (them == null)
+                return;
+            foreach (Dimension theirs in them)
+            {
+                Dimension mine = this[theirs.DimensionID];
+                if (mine == null)
+                    Add(theirs);
+                else
+                    mine.Answers.Merge(theirs.Answers);
+            }
+        }
+
+        /// <summary>Removes the dimensions that keep does not hold and returns them; the others keep only keep's answers.</summary>
+        public DimensionList RemoveAllExcept(DimensionList keep)
+        {
+            DimensionList remove = new DimensionList();
+            foreach (Dimension dimension in this)
+            {
+                Dimension same = keep[dimension.DimensionID];
+                if (same == null)
+                    remove.Add(dimension);
+                else
+                    dimension.Answers.RemoveAllExcept(same.Answers);
+            }
+            foreach (Dimension dimension in remove)
+                Remove(dimension);
+            return remove;
+        }
+
+        /// <summary>Clears each current answer that its dimension's answers no longer hold.</summary>
+        public void ClearInvalidAnswers()
+        {
+            foreach (Dimension dimension in this)
+                if (dimension.CurrentAnswer != null && dimension.Answers[dimension.CurrentAnswer.BackendName] == null)
+                    dimension.ClearAnswer();
+        }
+    }
+}

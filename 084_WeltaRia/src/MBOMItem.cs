@@ -1,0 +1,14 @@
+namespace WeltaRia
+{
+    /// <summary>
+    /// A manufacturing BOM entry of a BOM item: a part number and its quantity.
+    /// </summary>
+    public class MBOMItem
+    {
+        public MBOMItem() { }
+        public MBOMItem(string number, float value) { Number = number; Value = value; }
+
+        public string Number { get; set; }
+        public float Value { get; set; }
+    }
+}

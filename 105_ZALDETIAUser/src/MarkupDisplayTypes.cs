@@ -1,0 +1,15 @@
+namespace ZALDETIA.User
+{
+    /// <summary>How a user sees markups on prices (clsUser.MarkupDisplayType).</summary>
+    public enum MarkupDisplayTypes
+    {
+        Normal,
+        Markup,
+        Discount,
+        GrossMargin,
+        Multiplier,
+        Percent,
+        PercentOfList,
+        Standard
+    }
+}
