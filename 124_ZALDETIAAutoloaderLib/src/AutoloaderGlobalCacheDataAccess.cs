@@ -27,7 +27,7 @@ namespace ZALDETIA.AutoloaderLib
             m_oGlobalDataCacheServerInfo = GlobalDataCacheServerInfo;
             m_sAppPath = typeof(DataAccessManager).Assembly.Location;
             // Keeps the folder holding the assembly, without a trailing "\", as the log location.
-            m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf("\\"));
+            m_sAppPath = System.IO.Path.GetDirectoryName(m_sAppPath);
             m_oLog = new DataAccessLogUtility(m_sAppPath);
         }
 

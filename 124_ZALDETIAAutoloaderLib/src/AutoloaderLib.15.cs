@@ -31,6 +31,7 @@ namespace ZALDETIA.AutoloaderLib
         public const string CENTERPOINT_DB_SQLCE_BLANK = "\\BlankCenterpoint.sdf";
         public const string CENTERPOINT_DB_TEMP_SQLCE = "\\Centerpoint-temp.sdf";
         public const string CENTERPOINT_DB_ACCESS = "\\Centerpoint.mdb";
+        public const string CENTERPOINT_DB_SQLITE = "\\Centerpoint.db3";
         public const string CENTERPOINT_DB_ACCESS_BACKUP = "\\Centerpoint.bak";
         public const string CENTERPOINT_DB_ACCESS_BACKUP_PASSWORD = "";
         public const string CENTERPOINT_DB_PASSWORD_FILE = "\\Centerpoint.pwd";
@@ -147,6 +148,8 @@ namespace ZALDETIA.AutoloaderLib
         public string SessionID;
         public string UserID { get; set; }
         public string User_ID { get { return UserID; } set { UserID = value; } }
+        public string Username { get { return sUsername; } set { sUsername = value; } }
+        public string Password { get { return sPassword; } set { sPassword = value; } }
         public string MachineID { get { return m_sMachineID; } set { m_sMachineID = value; } }
         public Guid ConfiguratorID { get; set; }
         public string WebAuthenticationKey { get { return m_sWebAuthenticationKey; } set { m_sWebAuthenticationKey = value; } }

@@ -766,7 +766,7 @@ namespace ZALDETIA.AutoloaderLib
         /// <param name="createLocalDBIfMissing">set to true to create a new local database when none exists</param>
         public void UpdateDataProviderType(bool createLocalDBIfMissing)
         {
-            // SQL Server Compact is preferred when both local databases exist.
+            // SQL Server Compact is preferred, then Access, then SQLite, when several local databases exist.
             if (File.Exists(this.RootDirectory + CENTERPOINT_DB_SQLCE))
             {
                 this.m_eDataProviderType = DataProviderType.SQLCE;
@@ -776,6 +776,11 @@ namespace ZALDETIA.AutoloaderLib
             {
                 this.m_eDataProviderType = DataProviderType.OleDb;
                 this.DatabaseLocation = RootDirectory + CENTERPOINT_DB_ACCESS;
+            }
+            else if (File.Exists(this.RootDirectory + CENTERPOINT_DB_SQLITE))
+            {
+                this.m_eDataProviderType = DataProviderType.SQLite;
+                this.DatabaseLocation = RootDirectory + CENTERPOINT_DB_SQLITE;
             }
             else if (createLocalDBIfMissing && this.m_bAllowConversionOfCenterpointDatabase)
             {

@@ -276,7 +276,7 @@ namespace ZALDETIA.AutoloaderLib
             if (m_WriteManifestDebugXmlFiles)
             {
                 strTmp = typeof(AutoloaderLib).Assembly.Location;
-                strTmp = strTmp.Substring(0, strTmp.LastIndexOf("\\"));
+                strTmp = System.IO.Path.GetDirectoryName(strTmp);
             }
 
 
@@ -459,9 +459,9 @@ namespace ZALDETIA.AutoloaderLib
             // Any path that cannot be resolved counts as outside.
             try
             {
-                // The root is normalised to end in exactly one backslash so "C:\\App" does not
+                // The root is normalised to end in exactly one separator so "C:\\App" does not
                 // also match "C:\\AppOther".
-                string rootFull = Path.GetFullPath(directory + "\\").TrimEnd('\\') + "\\";
+                string rootFull = Path.GetFullPath(directory + "\\").TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar;
                 string fileFull = Path.GetFullPath(directory + "\\" + fileName);
                 return fileFull.StartsWith(rootFull, StringComparison.OrdinalIgnoreCase);
             }

@@ -642,7 +642,7 @@ namespace ZALDETIA.AutoloaderLib
             string fileName = typeof(AutoloaderLib).Assembly.Location;
             // The config file is looked for beside the library assembly. TerminalServerPathsConfig
             // is appended directly, so it has to begin with a backslash.
-            fileName = fileName.Substring(0, fileName.LastIndexOf("\\"));
+            fileName = Path.GetDirectoryName(fileName);
             fileName = fileName + TerminalServerPathsConfig;
             if (File.Exists(fileName))
             {

@@ -546,7 +546,7 @@ namespace ZALDETIA.AutoloaderLib
         public void Init(List<string> WebServers, string secureService, bool bAutoloaderCacheEnabled, string sAutoloaderCacheDirectory, WebDAVServerInfo GlobalDataCacheServerInfo, bool bInternalUser, bool bWCFHttpsViaProxy, int WCFMaxMessageSize, int WCFTimeOutMinutes)
         {
             m_sAppPath = typeof(DataAccessManager).Assembly.Location;
-            m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf("\\"));
+            m_sAppPath = System.IO.Path.GetDirectoryName(m_sAppPath);
             m_oLog = new DataAccessLogUtility(m_sAppPath);
             // This creates a new web services object. The WCF settings below must be applied after
             // it, or they would land on a replaced instance.
@@ -771,7 +771,7 @@ namespace ZALDETIA.AutoloaderLib
             if (m_sAppPath == null || m_oLog == null)
             {
                 m_sAppPath = typeof(DataAccessManager).Assembly.Location;
-                m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf("\\"));
+                m_sAppPath = System.IO.Path.GetDirectoryName(m_sAppPath);
                 m_oLog = new DataAccessLogUtility(m_sAppPath);
             }
           
@@ -1979,7 +1979,7 @@ namespace ZALDETIA.AutoloaderLib
             if (m_sAppPath == null || m_oLog == null)
             {
                 m_sAppPath = typeof(DataAccessManager).Assembly.Location;
-                m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf("\\"));
+                m_sAppPath = System.IO.Path.GetDirectoryName(m_sAppPath);
                 m_oLog = new DataAccessLogUtility(m_sAppPath);
             }
 

@@ -30,7 +30,10 @@ namespace ZALDETIA.AutoloaderLib
 			List<Process> ret = new List<Process>();
 			foreach (Process p in processes)
 			{
-				if (String.Equals(p.ProcessName, processName, System.StringComparison.OrdinalIgnoreCase))
+				// ProcessName throws when the process has exited since the list was taken: it is skipped.
+				string name = null;
+				try { name = p.ProcessName; } catch (InvalidOperationException) { }
+				if (String.Equals(name, processName, System.StringComparison.OrdinalIgnoreCase))
 				{
 					string origin = null;
 					try

@@ -355,6 +355,8 @@ namespace ZALDETIA.AutoloaderLib
 
         public static void SetFileSecurity(string FilePath)
         {
+            // Windows access rules: a Unix file keeps its own permissions.
+            if (Environment.OSVersion.Platform == PlatformID.Unix) return;
             System.Security.Principal.SecurityIdentifier usersSID =
                 new System.Security.Principal.SecurityIdentifier(
                     System.Security.Principal.WellKnownSidType.BuiltinUsersSid, null);

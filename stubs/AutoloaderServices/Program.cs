@@ -2,16 +2,22 @@
 // library call: a SOAP 1.1 responder on a local address that answers from the files of a server folder.
 //   mono AutoloaderServices.exe http://127.0.0.1:8731/ SERVERFOLDER
 // Served: IsAlive, InitializeVersioning, AuthenticateUserSimple, IsLoggedInRemotely, GetRequiredDotNetVersions,
-// CanAutoloaderDownload, GetServerManifestForUser, GetListOfAutoloaderFilesWithVersions, GetApplicationName,
-// GetReportingDBVersionAndPKVendors. SERVERFOLDER/users.txt: one "name password" a line; DotNetVersions.xml (optional): the .NET
-// versions the server requires; release/: the files of the current release; autoloaderfiles.txt (optional): those of
-// them that make up the Autoloader, one a line; reportingversion.txt and pkvendors.txt (optional): the reporting
-// database's version and the PK vendors' names, one a line; configurators.txt (optional): the configurators, one a
-// line, its 8 fields (id, name, version id, version, working path, PK version, secondary name and class) split by '|'; a file named "updating" there: the server is being updated and allows no downloads.
+// CanAutoloaderDownload, GetServerManifestForUser, GetListOfAutoloaderFilesWithVersions, GetApplicationName, and the
+// other calls of a check for updates and of the download of the files that changed. In SERVERFOLDER:
+// users.txt: one "name password" a line, " internal" after it for an internal user; release/: the files of the
+// current release; and, each optional: DotNetVersions.xml: the .NET versions the server requires; autoloaderfiles.txt:
+// those files of release/ that make up the Autoloader, one a line; reportingversion.txt, pkvendors.txt: the reporting
+// database's version, the PK vendors' names one a line; configurators.txt: the configurators, one a line, its 8 fields
+// (id, name, version id, version, working path, PK version, secondary name and class) split by '|';
+// CheckDatabaseUpdate.xml, CheckBrandedDatabaseUpdate.xml, CheckSqlToAccessUpdate2.xml: the database updates offered,
+// as those calls return them; installs.xml: the applications to install; a file named "throttled": downloads are
+// throttled; a file named "updating": the server is being updated and allows no downloads. The server keeps no local
+// database password. records.log: what the client reports of its runs, written here.
 // Each request is logged to stdout; a method it does not serve gets a SOAP fault.
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.IO.Compression;
 using System.Linq;
 using System.Net;
 using System.Security.Cryptography;
@@ -97,20 +103,66 @@ namespace AutoloaderServices
             { "GetServerManifestForUser", a => new object[] { "Success", "xmlApplications", ApplicationList() } },
             { "GetListOfAutoloaderFilesWithVersions", a => {
                 string[] aNames = Lines("autoloaderfiles.txt");
-                return new object[] { "Success", "AutoloaderFiles", aNames, "Versions", aNames.Select(n => Hash(Path.Combine(s_sFolder, "release", n.TrimStart('\\').Replace('\\', '/')))).ToArray() }; } },
+                return new object[] { "Success", "AutoloaderFiles", aNames, "Versions", aNames.Select(n => Hash(ReleaseFile(n))).ToArray() }; } },
             { "GetApplicationName", a => new object[] { "Success", "applicationName", "Centerpoint" } },
             { "CanAutoloaderDownload", a => new object[] { !File.Exists(Path.Combine(s_sFolder, "updating")) } },
-            { "GetReportingDBVersionAndPKVendors", a => new object[] { null, "returnCodeReporting", "Success", "reportingVersion", ServerData("reportingversion.txt", "0").Trim(),
+            { "GetReportingDBVersionAndPKVendors", a => new object[] { null, "returnCodeReporting", ServerData("reportingversion.txt", "") == "" ? "DataNotFoundInDatabase" : "Success", "reportingVersion", ServerData("reportingversion.txt", "0").Trim(),
                 "returnCodeVendor", "Success", "vendorBackendNames", Lines("pkvendors.txt") } },
             { "GetServerConfigurators", a => new object[] { "Success", "data", Lines("configurators.txt").SelectMany(l => l.Split('|')).ToArray() } },
+            { "GetCurrentConfiguratorPKInformation", a => {
+                string[] aFields = Lines("configurators.txt").Select(l => l.Split('|')).FirstOrDefault(f => new Guid(f[0]) == new Guid(a["ConfiguratorID"]));
+                return aFields == null ? new object[] { "DataNotFoundInDatabase" } : new object[] { "Success", "configuratorVersion", aFields[3],
+                    "workingPath", aFields[4], "pkVersion", aFields[5], "UserHasAccessToAllBrands", true, "UserBrands", "" }; } },
+            { "IsUserInternal", a => new object[] { "Success", "InternalUser", Lines("users.txt").Select(l => l.Split(' '))
+                .Any(p => p.Length == 3 && p[2] == "internal" && UserId(p[0]) == new Guid(a["UserID"])) } },
+            { "DownloadListOfApplicationInstalls", a => new object[] { "Success", "installs", ServerData("installs.xml", "") } },
+            { "GetAutoloaderThrottleSettings", a => new object[] { null, "iMaxSimultaneousConnections", 0, "sEmail", "", "sProfile", "",
+                "bIsThrottled", File.Exists(Path.Combine(s_sFolder, "throttled")) } },
+            { "GetCenterpointDBPassword", a => new object[] { "DataNotFoundInDatabase", "Password", "" } },
+            { "GetTotalFileChunk", a => new object[] { File.Exists(ReleaseFile(a["filename"])) ? "Success" : "FileNotFound", "totalChunk", 1 } },
+            { "GetFileChunkNCompress3", a => {
+                // A file goes whole, as one chunk, gzipped.
+                MemoryStream oZipped = new MemoryStream();
+                using (Stream oFile = File.OpenRead(ReleaseFile(a["fileName"])), oZip = new GZipStream(oZipped, CompressionMode.Compress))
+                    oFile.CopyTo(oZip);
+                return new object[] { oZipped.ToArray(), "FileZipType", 2 }; } },
             { "GetRequiredDotNetVersions", a => new object[] { "Success", "VersionData", ServerData("DotNetVersions.xml", "<DotNetVersionDataList />") } },
         };
+
+        static Program()
+        {
+            // The database updates the server offers, as the XML each of these returns.
+            foreach (string sMethod in new[] { "CheckDatabaseUpdate", "CheckBrandedDatabaseUpdate", "CheckSqlToAccessUpdate2" })
+                Handlers.Add(sMethod, a => new object[] { "Success", "ReturnXML", ServerData(sMethod + ".xml", "<DatabaseTables />") });
+            // The updater asks for the Autoloader's own files under its own names, a chunk by its path under the
+            // application's folder, "\\Centerpoint\\", which is release/ here.
+            Handlers.Add("AutoloaderUpdaterGetTotalFileChunk", a => Handlers["GetTotalFileChunk"](a));
+            Handlers.Add("AutoloaderUpdaterGetFileChunkNCompress3", a => {
+                a["fileName"] = a["Filename"].Substring(a["Filename"].IndexOf('\\', 1)); return Handlers["GetFileChunkNCompress3"](a); });
+            // What the client reports of its runs: kept in records.log, one call a line.
+            foreach (string sMethod in new[] { "InsertAutoloaderSession", "UpdateMachinesAutoloaderLastStarted", "InsertOrUpdateAutoloaderThrottleRecord",
+                "AddDownloadInfo", "UpdateAutoloaderSession", "InsertAutoloaderServerSideRecords" })
+                Handlers.Add(sMethod, a => {
+                    File.AppendAllText(Path.Combine(s_sFolder, "records.log"), sMethod + " " + string.Join(" ", a.Values) + Environment.NewLine);
+                    return new object[] { sMethod.StartsWith("Insert") || sMethod == "UpdateAutoloaderSession" ? null : "Success" }; });
+        }
 
         /// <summary>Data the server keeps in a file of its folder, or its empty form when it keeps none.</summary>
         private static string ServerData(string sFile, string sEmpty)
         {
             string sPath = Path.Combine(s_sFolder, sFile);
             return File.Exists(sPath) ? File.ReadAllText(sPath) : sEmpty;
+        }
+
+        /// <summary>The file of release/ that a client names: "\\sub\\a.dll", after a "|" the name it caches it under.</summary>
+        private static string ReleaseFile(string sName)
+        {
+            return Path.Combine(s_sFolder, "release", sName.Split('|')[0].TrimStart('\\').Replace('\\', '/'));
+        }
+
+        private static Guid UserId(string sUser)
+        {
+            return new Guid(MD5.Create().ComputeHash(Encoding.UTF8.GetBytes(sUser)));
         }
 
         private static string[] Lines(string sFile)
@@ -131,7 +183,7 @@ namespace AutoloaderServices
                 FileInfo oInfo = new FileInfo(sFile);
                 string sHash = Hash(sFile);
                 oFiles.Add(new XElement("file", new XAttribute("name", sFile.Substring(sRelease.Length).Replace('/', '\\')),
-                    new XAttribute("version", sHash), new XAttribute("filesize", oInfo.Length), new XAttribute("filechunk", 1),
+                    new XAttribute("version", sHash), new XAttribute("filesize", oInfo.Length), new XAttribute("filechunk", 1), new XAttribute("zip", 2),
                     new XAttribute("t", oInfo.LastWriteTimeUtc.ToString("yyyy-MM-dd HH:mm:ssZ", System.Globalization.CultureInfo.InvariantCulture))));
             }
             Func<string, object, XElement> fnValue = (n, v) => new XElement(n, new XAttribute("value", v));
@@ -166,10 +218,10 @@ namespace AutoloaderServices
             a.TryGetValue("username", out sUser);
             if (!a.TryGetValue("password", out sPassword)) sPassword = "";
             bool bKnown = sPassword.Length > 0 && File.ReadAllLines(Path.Combine(s_sFolder, "users.txt"))
-                .Select(l => l.Split(' ')).Any(p => p.Length == 2 && p[0] == sUser && p[1] == sPassword);
+                .Select(l => l.Split(' ')).Any(p => p.Length >= 2 && p[0] == sUser && p[1] == sPassword);
             if (!bKnown)
                 return new object[] { false, "userID", Guid.Empty, "sessionID", "", "passwordExpirationDate", DateTime.MinValue };
-            Guid gUser = new Guid(MD5.Create().ComputeHash(Encoding.UTF8.GetBytes(sUser)));
+            Guid gUser = UserId(sUser);
             string sSession = Guid.NewGuid().ToString("N");
             s_oSessions.Add(sSession);
             return new object[] { true, "userID", gUser, "sessionID", sSession, "passwordExpirationDate", DateTime.Today.AddYears(1) };

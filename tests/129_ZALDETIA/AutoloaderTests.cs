@@ -18,7 +18,29 @@ namespace Suite.Tests
                 if (sFile.EndsWith(".dll") || sFile.EndsWith(".exe") || sFile.EndsWith(".so"))
                     File.Copy(sFile, Path.Combine(sFolder, Path.GetFileName(sFile)));
             }
+            File.WriteAllText(Path.Combine(sFolder, "Centerpoint.db3"), ""); // an empty local database
             return sFolder;
+        }
+
+        /// <summary>
+        /// Starts the update-service stand-in on a free local port with a server folder of one user, and points the
+        /// installation's Autoloader.config at it.
+        /// </summary>
+        private static Process StartServer(string sFolder, out string sServer)
+        {
+            sServer = Path.Combine(sFolder, "server");
+            Directory.CreateDirectory(Path.Combine(sServer, "release"));
+            File.WriteAllText(Path.Combine(sServer, "users.txt"), "dealer s3cret\n");
+            System.Net.Sockets.TcpListener oPort = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+            oPort.Start();
+            string sAddress = "http://127.0.0.1:" + ((System.Net.IPEndPoint)oPort.LocalEndpoint).Port + "/";
+            oPort.Stop();
+            File.WriteAllText(Path.Combine(sFolder, "Autoloader.config"), "<configuration><autoloader RemoteServer1=\"" + sAddress +
+                "\" SecureService=\"SecureServices.asmx\" AutoloaderService=\"AutoloaderServices.asmx\" /></configuration>");
+            Process oServer = Process.Start(new ProcessStartInfo("mono", "\"" + typeof(AutoloaderServices.Program).Assembly.Location + "\" " + sAddress + " \"" + sServer + "\"")
+                { UseShellExecute = false, RedirectStandardOutput = true });
+            oServer.StandardOutput.ReadLine();
+            return oServer;
         }
 
         private static int RunAutoloader(string sFolder, string sArguments)
@@ -32,25 +54,33 @@ namespace Suite.Tests
             }
         }
 
-        [Fact(Skip = "Runs once ZALDETIA.AutoloaderLib runs under Mono: its config path, its assembly-folder paths and its status form")]
+        [Fact]
         public void LoginIsCheckedByTheServerAndAMissingPasswordExitsWithFour()
         {
-            string sFolder = MakeInstallFolder(), sServer = Path.Combine(sFolder, "server");
-            Directory.CreateDirectory(sServer);
-            File.WriteAllText(Path.Combine(sServer, "users.txt"), "dealer s3cret\n");
-            System.Net.Sockets.TcpListener oPort = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
-            oPort.Start();
-            string sAddress = "http://127.0.0.1:" + ((System.Net.IPEndPoint)oPort.LocalEndpoint).Port + "/";
-            oPort.Stop();
-            File.WriteAllText(Path.Combine(sFolder, "Autoloader.config"), "<configuration><autoloader RemoteServer1=\"" + sAddress +
-                "\" SecureService=\"SecureServices.asmx\" AutoloaderService=\"AutoloaderServices.asmx\" /></configuration>");
-            Process oServer = Process.Start(new ProcessStartInfo("mono", "\"" + typeof(AutoloaderServices.Program).Assembly.Location + "\" " + sAddress + " \"" + sServer + "\"")
-                { UseShellExecute = false, RedirectStandardOutput = true });
+            string sFolder = MakeInstallFolder(), sServer;
+            Process oServer = StartServer(sFolder, out sServer);
             try
             {
-                oServer.StandardOutput.ReadLine();
                 Assert.Equal(4, RunAutoloader(sFolder, "dealer \"\" NONE silentmode"));
-                Assert.NotEqual(4, RunAutoloader(sFolder, "dealer s3cret NONE silentmode"));
+                Assert.Equal(0, RunAutoloader(sFolder, "dealer s3cret NONE silentmode"));
+            }
+            finally { oServer.Kill(); Directory.Delete(sFolder, true); }
+        }
+
+        [Fact]
+        public void DownloadsTheFilesThatChangedOnTheServerIntoTheInstallation()
+        {
+            string sFolder = MakeInstallFolder(), sServer;
+            Process oServer = StartServer(sFolder, out sServer);
+            try
+            {
+                Directory.CreateDirectory(Path.Combine(sServer, "release", "Data"));
+                File.WriteAllText(Path.Combine(sServer, "release", "Data", "prices.txt"), "version 2");
+                Directory.CreateDirectory(Path.Combine(sFolder, "Data"));
+                File.WriteAllText(Path.Combine(sFolder, "Data", "prices.txt"), "version 1");
+
+                Assert.Equal(0, RunAutoloader(sFolder, "dealer s3cret NONE silentmode"));
+                Assert.Equal("version 2", File.ReadAllText(Path.Combine(sFolder, "Data", "prices.txt")));
             }
             finally { oServer.Kill(); Directory.Delete(sFolder, true); }
         }

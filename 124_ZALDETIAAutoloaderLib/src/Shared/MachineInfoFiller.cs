@@ -287,7 +287,7 @@ namespace ZALDETIA.AutoloaderLib.Shared
 			try
 			{
 				string working_diretory = typeof(ZALDETIA.AutoloaderLib.Shared.MachineInfoFiller).Assembly.Location;
-				working_diretory = working_diretory.Substring( 0, working_diretory.LastIndexOf(@"\") );
+				working_diretory = System.IO.Path.GetDirectoryName(working_diretory);
 
 				System.IO.DirectoryInfo df = new System.IO.DirectoryInfo(working_diretory);			
 				System.IO.FileInfo fi = new System.IO.FileInfo(df.FullName + @"\FENMERO_App.ver");

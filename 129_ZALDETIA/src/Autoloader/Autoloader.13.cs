@@ -47,6 +47,8 @@ namespace ZALDETIA.Autoloader
             PasswordExpirationDate = dtPasswordExpires;
             oAutoloaderLib.User_ID = gUserID.ToString();
             oAutoloaderLib.SessionID = sSessionID;
+            oAutoloaderLib.Username = sUsername;
+            oAutoloaderLib.Password = sPassword;
             return DialogResult.OK;
         }
 

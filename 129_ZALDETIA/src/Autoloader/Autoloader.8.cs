@@ -164,6 +164,7 @@ namespace ZALDETIA.Autoloader
                 if (!di.Exists)
                 {
                     di.Create();
+                    di.Refresh();
                 }
                 di.Attributes = FileAttributes.Hidden;
 
@@ -180,6 +181,7 @@ namespace ZALDETIA.Autoloader
                 if (!di.Exists)
                 {
                     di.Create();
+                    di.Refresh();
                 }
                 di.Attributes = FileAttributes.Hidden;
 
@@ -293,12 +295,14 @@ namespace ZALDETIA.Autoloader
                 if (!di.Exists)
                 {
                     di.Create();
+                    di.Refresh();
                 }
                 di.Attributes = FileAttributes.Hidden;
                 di = new DirectoryInfo(TempDir);
                 if (!di.Exists)
                 {
                     di.Create();
+                    di.Refresh();
                 }
                 di.Attributes = FileAttributes.Hidden;
                 sZipFileName = TempDir + sVersionFilePath + ".zip";
@@ -342,6 +346,7 @@ namespace ZALDETIA.Autoloader
                 if (!di.Exists)
                 {
                     di.Create();
+                    di.Refresh();
                 }
                 di.Attributes = FileAttributes.Hidden;
                 if (fileName.IndexOf("\\") == -1)
@@ -357,6 +362,7 @@ namespace ZALDETIA.Autoloader
                 if (!di.Exists)
                 {
                     di.Create();
+                    di.Refresh();
                 }
                 di.Attributes = FileAttributes.Hidden;
                 FileInfo filename2 = new FileInfo(TempDir + fileName + ".zip");

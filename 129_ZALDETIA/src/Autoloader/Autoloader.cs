@@ -224,7 +224,7 @@ namespace ZALDETIA.Autoloader
 
             this.RootDirectory = sRootOrOverridenAppPath;
             
-            this.ConfigFileDirectory = sRootOrOverridenAppPath;
+            this.ConfigFileDirectory = sRootOrOverridenAppPath + @"\";
             
             // Plain string concatenation is used, so the path must not end with a backslash or the
             // result contains a doubled separator.
@@ -237,6 +237,7 @@ namespace ZALDETIA.Autoloader
             // Settings must be read before the temp folder is chosen. ExtractToClientTempDirectory
             // and IgnoreTempDirectories both come from this call.
             oAutoloaderLib.ParseConfigFile(ConfigFileDirectory, ref bHasInvalidConfigFile);
+            m_oMachineInfo = oAutoloaderLib.GetMachineInformation();
             
             if (oAutoloaderLib.ExtractToClientTempDirectory == false)
             {

@@ -323,6 +323,7 @@ namespace ZALDETIA.AutoloaderLib
             {
                 ParseConfigFile(configFileDirectory);
             }
+            UpdateDataProviderType(false);
         }
 
         public void ParseConfigFile(String configFileDirectory)

@@ -738,6 +738,7 @@ namespace ZALDETIA.AutoloaderUpdater
             if (!tempDir.Exists)
             {
                 tempDir.Create();
+                tempDir.Refresh();
             }
             tempDir.Attributes = FileAttributes.Hidden;
         }
@@ -926,6 +927,7 @@ namespace ZALDETIA.AutoloaderUpdater
                                         if (!FolderTemp.Exists)
                                         {
                                             FolderTemp.Create();
+                                            FolderTemp.Refresh();
                                             FolderTemp.Attributes = FileAttributes.Hidden;
                                             folders.Add(path);
                                         }
@@ -1031,7 +1033,7 @@ namespace ZALDETIA.AutoloaderUpdater
         {
             try
             {
-                string basePath = Path.GetFullPath(baseFolder).TrimEnd('\\') + "\\";
+                string basePath = Path.GetFullPath(baseFolder).TrimEnd(Path.DirectorySeparatorChar) + Path.DirectorySeparatorChar;
                 string fullPath = Path.GetFullPath(basePath + relativePath.TrimStart('\\', '/'));
                 return fullPath.StartsWith(basePath, StringComparison.OrdinalIgnoreCase);
             }
