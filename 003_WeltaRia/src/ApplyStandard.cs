@@ -14,7 +14,7 @@ namespace WeltaRia
         }
 
         // Checks to see if we need to apply the standard to the setoffsets
-        public bool ApplyStandardToWindowSet(AWindowset oWS, WeltaRia.Data.IDataAccess oIDA, DataAccessInterface.Resource.Standard s, WeltaRia.Data.AnsweredBy answeredBy)
+        public bool ApplyStandardToWindowSet(AWindowset oWS, WeltaRia.Data.IDataAccess oIDA, Standard s, AnsweredBy answeredBy)
         {
             // See if we have the correct number of Windows
             if (oWS.Windows.Count != s.NumberWide)
@@ -25,7 +25,7 @@ namespace WeltaRia
 
                 foreach (Question q in oWS.LayoutQuestions)
                 {
-                    if (q.LayoutQuestionType == LayoutQuestionTypes.WidthsWide)
+                    if (q.LayoutQuestionType == LayoutQuestionTypes.NumberWide)
                     {
                         foreach (Answer a in q.Answers)
                         {
@@ -51,11 +51,11 @@ namespace WeltaRia
             {
                 // List-of-values dimensions are skipped because this overload only sets numeric
                 // height and width values.
-                if (d.MeasurementKind == MeasurementTypes.Height && d.QuestionType != QuestionTypes.LOV)
+                if (d.MeasurementKind == MeasurementTypes.Height && d.QuestionType != QuestionTypes.MultiChoiceNumeric)
                 {
                     oWS.TrackDimensionChange(d, s.Height, answeredBy);
                 }
-                if (d.MeasurementKind == MeasurementTypes.Width && d.QuestionType != QuestionTypes.LOV)
+                if (d.MeasurementKind == MeasurementTypes.Width && d.QuestionType != QuestionTypes.MultiChoiceNumeric)
                 {
                     oWS.TrackDimensionChange(d, s.Width, answeredBy);
                 }
@@ -78,14 +78,14 @@ namespace WeltaRia
         /// Loads the whole set from a serialization. The data access and mirror flag are accepted
         /// but not used here, and the method always returns true.
         /// </summary>
-        public bool ApplyStandardToWindowSet(AWindowset oWS, string serialization, WeltaRia.Data.IDataAccess oIDA, bool fMirrorHold, bool CreateMullWindowGroupsAfterCreatingWindows, DataAccessInterface.Resource.Standard s)
+        public bool ApplyStandardToWindowSet(AWindowset oWS, string serialization, WeltaRia.Data.IDataAccess oIDA, bool fMirrorHold, bool CreateMullWindowGroupsAfterCreatingWindows, Standard s)
         {
             oWS.LoadStandardSerialization(serialization, CreateMullWindowGroupsAfterCreatingWindows, s);
 
             return true;
         }
 
-        public bool ApplyStandardToWindow(AWindowset oWS, AWindow oW, string serialization, WeltaRia.Data.IDataAccess oIDA, bool fMirrorHold, bool CallFillWindows, Guid GroupID, DataAccessInterface.Resource.Standard s, WeltaRia.Data.AnsweredBy answeredBy = WeltaRia.Data.AnsweredBy.InitialValue)
+        public bool ApplyStandardToWindow(AWindowset oWS, AWindow oW, string serialization, WeltaRia.Data.IDataAccess oIDA, bool fMirrorHold, bool CallFillWindows, Guid GroupID, Standard s, AnsweredBy answeredBy = AnsweredBy.Initialization)
         {
             bool bRVal = false;
 
@@ -118,7 +118,7 @@ namespace WeltaRia
                         {
                             switch (d.QuestionType)
                             {
-                                case QuestionTypes.Number:
+                                case QuestionTypes.FreeNumeric:
                                     float iTemp;
                                     iTemp = d.Value;
                                     oW.TrackDimensionChange(dReal, iTemp, answeredBy);
@@ -152,8 +152,8 @@ namespace WeltaRia
                                     }
                                     break;
 
-                                case QuestionTypes.LOV:
-                                case QuestionTypes.Checkbox:
+                                case QuestionTypes.MultiChoiceNumeric:
+                                case QuestionTypes.MultiChoiceText:
                                     foreach (Answer a in dReal.Answers)
                                     {
                                         // A list or checkbox dimension with no answer in the
@@ -216,15 +216,15 @@ namespace WeltaRia
                                         //handle the Question accordingly
                                         switch (q.QuestionType)
                                         {
-                                            case QuestionTypes.Number:
+                                            case QuestionTypes.FreeNumeric:
                                                 oW.TrackQuestionChange(qReal, q.CurrentFloatValue, answeredBy);
                                                 break;
 
-                                            case QuestionTypes.Text:
+                                            case QuestionTypes.FreeText:
                                                 oW.TrackQuestionChange(qReal, q.CurrentStringValue, answeredBy);
                                                 break;
 
-                                            case QuestionTypes.Dropdown:
+                                            case QuestionTypes.MultiChoiceNumeric:
                                                 if (q.CurrentAnswer != null)
                                                 {
                                                     foreach (Answer a in qReal.Answers)
@@ -243,7 +243,7 @@ namespace WeltaRia
                                                 }
                                                 break;
 
-                                            case QuestionTypes.Checkbox:
+                                            case QuestionTypes.MultiChoiceText:
                                                 if (q.CurrentAnswer != null)
                                                 {
                                                     foreach (Answer a in qReal.Answers)
@@ -311,7 +311,7 @@ namespace WeltaRia
                                     // Questions marked NotApplicable in the standard are never
                                     // copied, so they cannot overwrite the current wrapping
                                     // answers.
-                                    if (oQT.AnsweredBy != AnsweredBy.NotApplicable)
+                                    if (oQT.AnsweredBy != AnsweredBy.None)
                                     {
                                         foreach (Question oQP in oQWP.Questions)
                                         {
@@ -323,15 +323,15 @@ namespace WeltaRia
                                                 //handle question in this standard
                                                 switch (oQP.QuestionType)
                                                 {
-                                                    case QuestionTypes.Number:
+                                                    case QuestionTypes.FreeNumeric:
                                                         oW.ParentWrapping.TrackQuestionChange(oQP, oQT.CurrentFloatValue, answeredBy);
                                                         break;
 
-                                                    case QuestionTypes.Text:
+                                                    case QuestionTypes.FreeText:
                                                         oW.ParentWrapping.TrackQuestionChange(oQP, oQT.CurrentStringValue, answeredBy);
                                                         break;
 
-                                                    case QuestionTypes.Dropdown:
+                                                    case QuestionTypes.MultiChoiceNumeric:
 
                                                         foreach (Answer a in oQP.Answers)
                                                         {
@@ -347,7 +347,7 @@ namespace WeltaRia
 
                                                         break;
 
-                                                    case QuestionTypes.Checkbox:
+                                                    case QuestionTypes.MultiChoiceText:
 
                                                         foreach (Answer a in oQP.Answers)
                                                         {
@@ -403,7 +403,7 @@ namespace WeltaRia
                         foreach (Question q in oTempW.Grilleapp.Questions)
                         {
                             // Only questions the standard actually answered are copied.
-                            if (q.AnsweredBy != AnsweredBy.NotApplicable)
+                            if (q.AnsweredBy != AnsweredBy.None)
                             {
                                 foreach (Question qReal in oW.Grilleapp.Questions)
                                 {
@@ -412,15 +412,15 @@ namespace WeltaRia
                                         //handle the Question accordingly
                                         switch (q.QuestionType)
                                         {
-                                            case QuestionTypes.Number:
+                                            case QuestionTypes.FreeNumeric:
                                                 oW.TrackQuestionChange(qReal, q.CurrentFloatValue, answeredBy);
                                                 break;
 
-                                            case QuestionTypes.Text:
+                                            case QuestionTypes.FreeText:
                                                 oW.TrackQuestionChange(qReal, q.CurrentStringValue, answeredBy);
                                                 break;
 
-                                            case QuestionTypes.Dropdown:
+                                            case QuestionTypes.MultiChoiceNumeric:
                                                 if (q.CurrentAnswer != null)
                                                 {
                                                     foreach (Answer a in qReal.Answers)
@@ -434,7 +434,7 @@ namespace WeltaRia
                                                 }
                                                 break;
 
-                                            case QuestionTypes.Checkbox:
+                                            case QuestionTypes.MultiChoiceText:
                                                 if (q.CurrentAnswer != null)
                                                 {
                                                     foreach (Answer a in qReal.Answers)
@@ -542,15 +542,15 @@ namespace WeltaRia
                                                 //handle the Question accordingly
                                                 switch (q.QuestionType)
                                                 {
-                                                    case QuestionTypes.Number:
+                                                    case QuestionTypes.FreeNumeric:
                                                         oW.TrackQuestionChange(qReal, q.CurrentFloatValue, answeredBy);
                                                         break;
 
-                                                    case QuestionTypes.Text:
+                                                    case QuestionTypes.FreeText:
                                                         oW.TrackQuestionChange(qReal, q.CurrentStringValue, answeredBy);
                                                         break;
 
-                                                    case QuestionTypes.Dropdown:
+                                                    case QuestionTypes.MultiChoiceNumeric:
                                                         if (q.CurrentAnswer != null)
                                                         {
                                                             foreach (Answer a in qReal.Answers)
@@ -564,7 +564,7 @@ namespace WeltaRia
                                                         }
                                                         break;
 
-                                                    case QuestionTypes.Checkbox:
+                                                    case QuestionTypes.MultiChoiceText:
                                                         if (q.CurrentAnswer != null)
                                                         {
                                                             foreach (Answer a in qReal.Answers)
@@ -627,21 +627,21 @@ namespace WeltaRia
                     {
                         switch (d.QuestionType)
                         {
-                            case QuestionTypes.Number:
+                            case QuestionTypes.FreeNumeric:
                                 float iTemp;
                                 iTemp = d.Value;
-                                Real.TrackDimensionChange(dReal, iTemp, WeltaRia.Data.AnsweredBy.Default);
+                                Real.TrackDimensionChange(dReal, iTemp, AnsweredBy.Default);
                                 break;
 
-                            case QuestionTypes.LOV:
-                            case QuestionTypes.Checkbox:
+                            case QuestionTypes.MultiChoiceNumeric:
+                            case QuestionTypes.MultiChoiceText:
                                 foreach (Answer a in dReal.Answers)
                                 {
                                     if (d.CurrentAnswer != null)
                                     {
                                         if (a.BackendName == d.CurrentAnswer.BackendName)
                                         {
-                                            Real.TrackDimensionChange(dReal, a, WeltaRia.Data.AnsweredBy.Default);
+                                            Real.TrackDimensionChange(dReal, a, AnsweredBy.Default);
                                             break;
                                         }
                                     }
@@ -692,36 +692,36 @@ namespace WeltaRia
                                         //handle the Question accordingly
                                         switch (q.QuestionType)
                                         {
-                                            case QuestionTypes.Number:
-                                                Real.TrackQuestionChange(qReal, q.CurrentFloatValue, WeltaRia.Data.AnsweredBy.Default);
+                                            case QuestionTypes.FreeNumeric:
+                                                Real.TrackQuestionChange(qReal, q.CurrentFloatValue, AnsweredBy.Default);
                                                 break;
 
-                                            case QuestionTypes.Text:
-                                                Real.TrackQuestionChange(qReal, q.CurrentStringValue, WeltaRia.Data.AnsweredBy.Default);
+                                            case QuestionTypes.FreeText:
+                                                Real.TrackQuestionChange(qReal, q.CurrentStringValue, AnsweredBy.Default);
                                                 break;
 
-                                            case QuestionTypes.Dropdown:
+                                            case QuestionTypes.MultiChoiceNumeric:
                                                 if (q.CurrentAnswer != null)
                                                 {
                                                     foreach (Answer a in qReal.Answers)
                                                     {
                                                         if (a.FloatValue == q.CurrentAnswer.FloatValue)
                                                         {
-                                                            Real.TrackQuestionChange(qReal, a, WeltaRia.Data.AnsweredBy.Default);
+                                                            Real.TrackQuestionChange(qReal, a, AnsweredBy.Default);
                                                             break;
                                                         }
                                                     }
                                                 }
                                                 break;
 
-                                            case QuestionTypes.Checkbox:
+                                            case QuestionTypes.MultiChoiceText:
                                                 if (q.CurrentAnswer != null)
                                                 {
                                                     foreach (Answer a in qReal.Answers)
                                                     {
                                                         if (a.DisplayName == q.CurrentAnswer.DisplayName)
                                                         {
-                                                            Real.TrackQuestionChange(qReal, a, WeltaRia.Data.AnsweredBy.Default);
+                                                            Real.TrackQuestionChange(qReal, a, AnsweredBy.Default);
                                                             break;
                                                         }
                                                     }

@@ -78,11 +78,11 @@ namespace WeltaRia
 			m_fBoxPerimeter = 2 * (oRect.Width + oRect.Height);
 
 
-			m_eWindowShape = WindowTypes.Unknown;
+			m_eWindowShape = WindowTypes.NotSet;
 
 			SGFunctions.CalcPerimeter(ref m_fPerimeter, m_alPrimes);
 			SGFunctions.CalcArea(ref m_fArea, m_alPrimes);	
-			m_oT = new BackerTruncation(oPC, oRD, ExtendFrom.XyPoint, false, TruncationPiece.ParentTypes.Undefined);
+			m_oT = new BackerTruncation(oPC, oRD, ExtendFrom.XyPoint, false, TruncationPiece.ParentTypes.Default);
 			m_oT.Parent = this;
 		}
 
@@ -228,7 +228,7 @@ namespace WeltaRia
 				}
 				else
 				{
-					m_eWindowShape = WindowTypes.Unknown;
+					m_eWindowShape = WindowTypes.NotSet;
 				}
                 // When no Type element exists, Type falls back to the Description element's value,
                 // so older XML without Type still loads with a type.
@@ -454,7 +454,7 @@ namespace WeltaRia
 				m_oRD = oRD;
 				LayerContainer oLayer = (LayerContainer) oPC.oLayers[0];
 				m_alPrimes = oLayer.oPrimes;
-				m_eRemovePair = RemovePair.Undefined;
+				m_eRemovePair = RemovePair.None;
 				m_eExtendFrom = Direction;
 				// The reference point is the centre of the layer limits, e.g. limits at (10,0)
 				// sized 40 by 20 give (30,10).
@@ -486,7 +486,7 @@ namespace WeltaRia
 
 		public override object GetClone()
 		{
-			BackerTruncation oClone = new BackerTruncation((PrimeContainer) m_oPC.GetClone(), this.m_oRD, this.m_eExtendFrom, false, TruncationPiece.ParentTypes.Undefined);
+			BackerTruncation oClone = new BackerTruncation((PrimeContainer) m_oPC.GetClone(), this.m_oRD, this.m_eExtendFrom, false, TruncationPiece.ParentTypes.Default);
 			oClone.Width = m_fWidth;
 			oClone.ReferencePoint = m_oReferencePoint;
 			oClone.Remove = m_eRemovePair;
@@ -550,23 +550,23 @@ namespace WeltaRia
 				object oSelfPrime = cpSelf.Pair[sInd];
 				for(int fInd = 0; fInd < 2; fInd++)
 				{
-					iIntersect = PrimeHelper.DoTheyIntersect(oSelfPrime, cpFriend.Pair[fInd], ref pt1, ref pt2, ref berlgeSelf, .008f);
+					iIntersect = PrimeHelper.DoTheyIntersect(oSelfPrime, cpFriend.Pair[fInd], out pt1, out pt2, out berlgeSelf, .008f);
                     PointF foo = PointF.Empty;
                     PointF bar = PointF.Empty;
 					switch(sSelfPrimeType)
 					{
 						case "DorroTo.RenderControl.Primes.DrawLine":
 						{
-                            if (iIntersect == IntersectPoint.Both)
+                            if (iIntersect == IntersectPoint.OnBoth)
                             {
                                 foo = pt1;
                                 bar = pt2;
                             }
-                            else if (iIntersect == IntersectPoint.Point1)
+                            else if (iIntersect == IntersectPoint.OnOne)
                             {
                                 foo = pt1;
                             }
-                            else if (iIntersect == IntersectPoint.Point2)
+                            else if (iIntersect == IntersectPoint.OnTwo)
                             {
                                 foo = pt2;
                             }
@@ -575,29 +575,29 @@ namespace WeltaRia
 								// No intersection with this friend prime; try the next one.
 								continue;	
                             }
-							PrimeHelper.FindClosestEnd(oSelfPrime, foo, ref testPT, ref i_Start_or_End_of_Pair);
+							PrimeHelper.FindClosestEnd(oSelfPrime, foo, out testPT, out i_Start_or_End_of_Pair);
 							cpSelf.SetTruncationInfo(sInd,  i_Start_or_End_of_Pair, foo, berlgeSelf, distance);
                             // A second point is only recorded when both intersection points were
                             // found.
                             if (!bar.IsEmpty)
                             {
-                                PrimeHelper.FindClosestEnd(oSelfPrime, bar, ref testPT, ref i_Start_or_End_of_Pair);
+                                PrimeHelper.FindClosestEnd(oSelfPrime, bar, out testPT, out i_Start_or_End_of_Pair);
                                 cpSelf.SetTruncationInfo(sInd, i_Start_or_End_of_Pair, bar, berlgeSelf, distance);
                             }
 							break;
 						}
 						case "DorroTo.RenderControl.Primes.DrawArc":
 						{
-                            if (iIntersect == IntersectPoint.Both)
+                            if (iIntersect == IntersectPoint.OnBoth)
                             {
                                 foo = pt1;
                                 bar = pt2;
                             }
-                            else if (iIntersect == IntersectPoint.Point1)
+                            else if (iIntersect == IntersectPoint.OnOne)
                             {
                                 foo = pt1;
                             }
-                            else if (iIntersect == IntersectPoint.Point2)
+                            else if (iIntersect == IntersectPoint.OnTwo)
                             {
                                 foo = pt2;
                             }
@@ -606,14 +606,14 @@ namespace WeltaRia
 								continue;	
                             }
 							
-							PrimeHelper.FindClosestEnd(oSelfPrime, foo, ref testPT, ref i_Start_or_End_of_Pair);
+							PrimeHelper.FindClosestEnd(oSelfPrime, foo, out testPT, out i_Start_or_End_of_Pair);
 							// For arcs the bulge is recomputed for the intersection point before
 							// storing it.
 							PrimeHelper.IsPointOnArc((DrawArc) oSelfPrime, foo, ref fBulgeTest, .004f);
 							cpSelf.SetTruncationInfo(sInd,  i_Start_or_End_of_Pair, foo, fBulgeTest, distance);
                             if (!bar.IsEmpty)
                             {
-                                PrimeHelper.FindClosestEnd(oSelfPrime, bar, ref testPT, ref i_Start_or_End_of_Pair);
+                                PrimeHelper.FindClosestEnd(oSelfPrime, bar, out testPT, out i_Start_or_End_of_Pair);
                                 cpSelf.SetTruncationInfo(sInd, i_Start_or_End_of_Pair, bar, berlgeSelf, distance);
                             }
 							break;	

@@ -48,21 +48,21 @@ namespace WeltaRia
                 // matching size is zero or negative. Any other type always sets the flag.
                 switch (m_SelectedRatio.Type)
                 {
-                    case RatioTypes.Flankers:
+                    case RatioTypes.SpecifyFlankers:
                         // The form !(x > 0) also treats NaN as "no size", which x <= 0 would not
                         // do.
                         if (!(m_specifiedFlankerSize > 0))
                             return;
                         break;
-                    case RatioTypes.Center:
+                    case RatioTypes.SpecifyCenter:
                         if (!(m_specifiedCenterSize > 0))
                             return;
                         break;
-                    case RatioTypes.First:
+                    case RatioTypes.SpecifyLeftOrBottom:
                         if (!(m_specifiedFirstSize > 0))
                             return;
                         break;
-                    case RatioTypes.Second:
+                    case RatioTypes.SpecifyRightOrTop:
                         if (!(m_specifiedSecondSize > 0))
                             return;
                         break;
@@ -159,7 +159,7 @@ namespace WeltaRia
 
             switch (SelectedRatio.Type)
             {
-                case RatioTypes.Center:
+                case RatioTypes.SpecifyCenter:
                     if (m_specifiedCenterSize <= 0)
                     {
                         errors.Add(LookRatioValidationError.SpecifyCenterInvalidCenterSize);
@@ -171,7 +171,7 @@ namespace WeltaRia
                         errors.Add(LookRatioValidationError.BaseLookSpecifyCenterInvalidCount);
                     }
                     break;
-                case RatioTypes.Flankers:
+                case RatioTypes.SpecifyFlankers:
                     if (m_specifiedFlankerSize <= 0)
                     {
                         errors.Add(LookRatioValidationError.SpecifyFlankersInvalidFlankerSize);
@@ -181,7 +181,7 @@ namespace WeltaRia
                         errors.Add(LookRatioValidationError.BaseLookSpecifyFlankersInvalidCount);
                     }
                     break;
-                case RatioTypes.First:
+                case RatioTypes.SpecifyLeftOrBottom:
                     if (m_specifiedFirstSize <= 0)
                     {
                         errors.Add(LookRatioValidationError.SpecifyFirstInvalidSize);
@@ -193,7 +193,7 @@ namespace WeltaRia
                         errors.Add(LookRatioValidationError.BaseLookSpecifyFirstInvalidCount);
                     }
                     break;
-                case RatioTypes.Second:
+                case RatioTypes.SpecifyRightOrTop:
                     if (m_specifiedSecondSize <= 0)
                     {
                         errors.Add(LookRatioValidationError.SpecifyLastInvalidSize);

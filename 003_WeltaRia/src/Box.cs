@@ -98,7 +98,7 @@ namespace WeltaRia
 			// outline perimeter is.
 			m_fBoxPerimeter = 2*(rfLimit.Width + rfLimit.Height);
 
-			m_oT = new BoxTruncation(oPC, oRD, ExtendFrom.Both, true, TruncationPiece.ParentTypes.PARENT_LAYERCONTAINER);
+			m_oT = new BoxTruncation(oPC, oRD, ExtendFrom.Both, true, TruncationPiece.ParentTypes.LayerContainer);
 			m_oT.Parent = this; 
 
 			m_sWidth = "";
@@ -550,7 +550,7 @@ namespace WeltaRia
 			DorroTo.RenderControl.Primes.LayerContainer LC = (DorroTo.RenderControl.Primes.LayerContainer)oPC.oLayers[0];
 			m_alPrimes = LC.oPrimes;
 
-			m_eRemovePair = RemovePair.REMOVE_NO;
+			m_eRemovePair = RemovePair.None;
 			m_eExtendFrom = Direction;
 			// The reference point is the centre of the layer limits; every piece is built relative
 			// to it.
@@ -574,7 +574,7 @@ namespace WeltaRia
 			// The clone always uses PARENT_BUTT and false for ForceCloseBothEnds, whatever this
 			// instance was built with; the piece list built by that constructor is then cleared
 			// and replaced by clones of this instance's pieces.
-			BoxTruncation bt = new BoxTruncation(m_oPC.GetClone(), m_oRD, m_eExtendFrom, false, TruncationPiece.ParentTypes.PARENT_BUTT);
+			BoxTruncation bt = new BoxTruncation(m_oPC.GetClone(), m_oRD, m_eExtendFrom, false, TruncationPiece.ParentTypes.Butt);
 
 			bt.Width = this.Width;
 			bt.ReferencePoint = this.ReferencePoint;
@@ -601,7 +601,7 @@ namespace WeltaRia
 			// pieces are modified, or a null reference follows.
 			switch (oBox.SG.WindowShape)
 			{
-				case AStainedGlass.WindowTypes.SADDLE://2021.10.13
+				case WindowTypes.Saddle://2021.10.13
 					{
 						// A saddle box gets a vertical casing line from the centre of the limits
 						// downward, and the outline is split along it; line pieces lying exactly
@@ -614,10 +614,10 @@ namespace WeltaRia
 
 							//2022.02.18
 							//2024.12.19 FOTD-6388
-							DrawLine dlVertical = new DrawLine(fVertical, fHorizital, fVertical, PC.Limits.Height + 10, 0, Color.White);
-							m_alPieceList.Add(new TruncationPiece(Guid.NewGuid(), TruncationPiece.ParentTypes.PARENT_CASING, dlVertical, m_oReferencePoint, this.m_eExtendFrom));
+							DrawLine dlVertical = new DrawLine(fVertical, fHorizital, fVertical, PC.Limits.Height + 10, 0, Color.White, 0);
+							m_alPieceList.Add(new TruncationPiece(Guid.NewGuid(), TruncationPiece.ParentTypes.Casing, dlVertical, m_oReferencePoint, this.m_eExtendFrom));
 
-							DivideOriginToSegments();
+							DivideOriginToSegments(0.5);
 
 							//2022.02.18 remove upper line
 							for (int i = 0; i < m_alPieceList.Count; i++)
@@ -635,7 +635,7 @@ namespace WeltaRia
 						}
 					}
 					break;
-				case AStainedGlass.WindowTypes.TRANSOM:
+				case WindowTypes.Transom:
 					{
 						if (m_alPieceList.Count < 6)
 						{
@@ -643,9 +643,9 @@ namespace WeltaRia
 							// and spans past the limits by 10 at both ends so that it cuts the
 							// whole outline.
 							float fY = PC.Limits.X + PC.Limits.Width / 2;
-							DrawLine dlHorizital = new DrawLine(fY, -10, fY, PC.Limits.Height + 10, 0, Color.White);
-							m_alPieceList.Add(new TruncationPiece(Guid.NewGuid(), TruncationPiece.ParentTypes.PARENT_CASING, dlHorizital, m_oReferencePoint, this.m_eExtendFrom));
-							DivideOriginToSegments();
+							DrawLine dlHorizital = new DrawLine(fY, -10, fY, PC.Limits.Height + 10, 0, Color.White, 0);
+							m_alPieceList.Add(new TruncationPiece(Guid.NewGuid(), TruncationPiece.ParentTypes.Casing, dlHorizital, m_oReferencePoint, this.m_eExtendFrom));
+							DivideOriginToSegments(0.5);
 
 							// After the split every line piece is removed, so only arcs remain for
 							// a transom.
@@ -658,16 +658,16 @@ namespace WeltaRia
 						}
 					}
 					break;
-				case AStainedGlass.WindowTypes.ROUND:
+				case WindowTypes.FullCircle:
 					{
 						if (m_alPieceList.Count < 2)
 						{
 							float fY = PC.Limits.Y + PC.Limits.Height / 2;
 							// The cutting line runs horizontally through the vertical centre,
 							// overshooting the width by 10 on each side.
-							DrawLine dlVertical = new DrawLine(-10, fY, PC.Limits.Width + 10, fY, 0, Color.White);
-							m_alPieceList.Add(new TruncationPiece(Guid.NewGuid(), TruncationPiece.ParentTypes.PARENT_CASING, dlVertical, m_oReferencePoint, this.m_eExtendFrom));
-							DivideOriginToSegments();
+							DrawLine dlVertical = new DrawLine(-10, fY, PC.Limits.Width + 10, fY, 0, Color.White, 0);
+							m_alPieceList.Add(new TruncationPiece(Guid.NewGuid(), TruncationPiece.ParentTypes.Casing, dlVertical, m_oReferencePoint, this.m_eExtendFrom));
+							DivideOriginToSegments(0.5);
 
 							for (int i = 0; i < m_alPieceList.Count; i++)
 							{
@@ -678,9 +678,9 @@ namespace WeltaRia
 						}
 					}
 					break;
-				case AStainedGlass.WindowTypes.Unknown:
-				case AStainedGlass.WindowTypes.RECT:
-				case AStainedGlass.WindowTypes.SHAPED:
+				case WindowTypes.NotSet:
+				case WindowTypes.Rectangle:
+				case WindowTypes.Other:
 				default:
 					break;
 			}
@@ -702,7 +702,7 @@ namespace WeltaRia
 			int iCaseGroup = 100;
 			foreach (TruncationPiece cp in m_alPieceList)
 			{
-				if (cp.GetPieceType().Equals(TruncationPiece.Type.DRAWLINE_CASING))
+				if (cp.GetPieceType().Equals(TruncationPiece.Type.Straight))
 					cp.Group = iCaseGroup;
 				else
 					iCaseGroup++;
@@ -717,20 +717,20 @@ namespace WeltaRia
 				TruncationGroup tgStart = (TruncationGroup)m_alGroupList[0];
 				TruncationGroup tgEnd = (TruncationGroup)m_alGroupList[m_alGroupList.Count - 1];
 
-				if (((TruncationPiece)tgStart.Pieces[0]).GetPieceType().Equals(TruncationPiece.Type.DRAWLINE_CASING))
+				if (((TruncationPiece)tgStart.Pieces[0]).GetPieceType().Equals(TruncationPiece.Type.Straight))
 				{
-					if (((TruncationPiece)tgEnd.Pieces[0]).GetPieceType().Equals(TruncationPiece.Type.DRAWLINE_CASING))
+					if (((TruncationPiece)tgEnd.Pieces[0]).GetPieceType().Equals(TruncationPiece.Type.Straight))
 					{
 						tgStart.Number = tgEnd.Number;
 					}
 				}
 			}
 
-			AStainedGlass.WindowTypes eSGType = 0;
+			WindowTypes eSGType = 0;
 			eSGType = oBox.SG.WindowShape;
 			switch (eSGType)
 			{
-				case AStainedGlass.WindowTypes.TRANSOM:
+				case WindowTypes.Transom:
 					{
 						// The 0.5 offset places arcs straddling the centre in group 1; only arcs
 						// with both ends to the right of it go to group 2. The cast assumes every
@@ -746,7 +746,7 @@ namespace WeltaRia
 						}
 					}
 					break;
-				case AStainedGlass.WindowTypes.ROUND:
+				case WindowTypes.FullCircle:
 					{
 						if (m_alPieceList.Count == 2)
 						{
@@ -789,23 +789,23 @@ namespace WeltaRia
 
 				// A result no greater than TOUCH_TAIL is taken to mean a crossing at head or tail;
 				// this relies on the enum order.
-				bDirection[wi] = ipSelf[wi,0]<=IntersectPoint.TOUCH_TAIL && ipSelf[wi,1]<=IntersectPoint.TOUCH_TAIL;
+				bDirection[wi] = ipSelf[wi,0]<=IntersectPoint.OnTwo && ipSelf[wi,1]<=IntersectPoint.OnTwo;
 			}
 
 			// This shortcut applies only when both pieces belong to a layer container and every
 			// pair of Self crosses every pair of Friend at head or tail.
-			if(ipSelf[0,0]<=IntersectPoint.TOUCH_TAIL && ipSelf[0,1]<=IntersectPoint.TOUCH_TAIL && ipSelf[1,0]<=IntersectPoint.TOUCH_TAIL && ipSelf[1,1]<=IntersectPoint.TOUCH_TAIL)
+			if(ipSelf[0,0]<=IntersectPoint.OnTwo && ipSelf[0,1]<=IntersectPoint.OnTwo && ipSelf[1,0]<=IntersectPoint.OnTwo && ipSelf[1,1]<=IntersectPoint.OnTwo)
 			{
-				if(cpSelf.ParentType.Equals(TruncationPiece.ParentTypes.PARENT_LAYERCONTAINER))
+				if(cpSelf.ParentType.Equals(TruncationPiece.ParentTypes.LayerContainer))
 				{//2021.12.09
-					if(cpFriend.ParentType.Equals(TruncationPiece.ParentTypes.PARENT_LAYERCONTAINER))
+					if(cpFriend.ParentType.Equals(TruncationPiece.ParentTypes.LayerContainer))
 					{
 						//Solved a problem that when moving a truncation piece, it would jump to the box and can't be placed.
 						PointF p = (pfPoint[0,0,(int)ipSelf[0,0]].X<pfPoint[0,0,(int)ipSelf[0,1]].X?pfPoint[0,0,(int)ipSelf[0,0]]:pfPoint[0,0,(int)ipSelf[0,1]]);
 
 						int n = 0;
 						PointF pf = new PointF(0,0);
-						PrimeHelper.FindClosestEnd(cpSelf.Pair[0], p, ref pf, out n);
+						PrimeHelper.FindClosestEnd(cpSelf.Pair[0], p, out pf, out n);
 
 						// Both pieces are trimmed at their crossings only if that point lies
 						// within twice Self's width of an end of Self's first pair; for example,
@@ -821,11 +821,11 @@ namespace WeltaRia
 								// For an arc the end index n is not recomputed, so it keeps the
 								// value found for the previous prime.
 								if(cpFriend.Pair[wi] is DrawLine)
-									PrimeHelper.FindClosestEnd(cpFriend.Pair[wi], pfDirection, ref pf, out n);
+									PrimeHelper.FindClosestEnd(cpFriend.Pair[wi], pfDirection, out pf, out n);
 								cpFriend.SetTruncationInfo(wi, n, pfDirection, fAngle[wi,wi], distance);
 
 								if(cpSelf.Pair[wi] is DrawLine)
-									PrimeHelper.FindClosestEnd(cpSelf.Pair[wi], pfDirection, ref pf, out n);
+									PrimeHelper.FindClosestEnd(cpSelf.Pair[wi], pfDirection, out pf, out n);
 								cpSelf.SetTruncationInfo(wi, n, pfDirection, fAngle[wi,wi], distance);
 							}
 
@@ -846,12 +846,12 @@ namespace WeltaRia
 					//Which is closer
 					int iMaxPoint = 0;
 					bool bFound = false;
-					if(ipSelf[wi,wj].Equals(IntersectPoint.TOUCH_HEAD))
+					if(ipSelf[wi,wj].Equals(IntersectPoint.OnOne))
 					{
 						iMaxPoint = 0;
 						bFound = true;
 					}
-					if(ipSelf[wi,wj].Equals(IntersectPoint.TOUCH_TAIL))
+					if(ipSelf[wi,wj].Equals(IntersectPoint.OnTwo))
 					{
 						iMaxPoint = 1;
 						bFound = true;
@@ -886,11 +886,11 @@ namespace WeltaRia
                     // Every touching combination is recorded, so when one side of Self meets both
                     // sides of Friend, the later wj overwrites the earlier truncation info and
                     // list entry.
-                    if (ipSelf[wi,wj]<=IntersectPoint.TOUCH_TAIL)
+                    if (ipSelf[wi,wj]<=IntersectPoint.OnTwo)
                     {
                         if(cpSelf.Pair[wi] is DrawLine)
                         {
-                            PrimeHelper.FindClosestEnd(cpSelf.Pair[wi], pfPoint[wi, wj,(int)ipSelf[wi,wj]], ref pfOther, out iClosest);
+                            PrimeHelper.FindClosestEnd(cpSelf.Pair[wi], pfPoint[wi, wj,(int)ipSelf[wi,wj]], out pfOther, out iClosest);
                             cpSelf.SetTruncationInfo(wi, iClosest, pfPoint[wi,wj,(int)ipSelf[wi,wj]], fAngle[wi, wj], distance);
                         }
                         else if(cpSelf.Pair[wi] is DrawArc)

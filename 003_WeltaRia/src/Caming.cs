@@ -93,7 +93,7 @@ namespace WeltaRia
             m_fBoxArea = rf.Width * rf.Height;
             m_fBoxPerimeter = 2 * (rf.Width + rf.Height);
 
-            m_oT = new Truncation(oPC, oRD, ExtendFrom.External, false, TruncationPiece.
+            m_oT = new Truncation(oPC, oRD, ExtendFrom.Outside, false, TruncationPiece.
                                                                       ParentTypes.Caming);
             m_sWidth = "";
             m_sHeartline = "";
@@ -378,7 +378,7 @@ namespace WeltaRia
             LayerContainer oLC = m_oT.SetWidth(Width);
             // In cabinet units the part number is appended to the new layer's name, e.g. "Layer
             // #12".
-            if (m_oSG != null && m_oSG.UnitType == SGUnitType.CABINET)
+            if (m_oSG != null && m_oSG.UnitType == SGUnitType.Cabinet)
                 oLC.sLayerName = oLC.sLayerName + " #" + PartNumber;
             return oLC;
         }
@@ -463,7 +463,7 @@ namespace WeltaRia
                 if (c.Equals(oOuterColor))
                 {
                     alOuterPieces.Add(p.ID);
-                    p.Extend = ExtendFrom.Internal;
+                    p.Extend = ExtendFrom.Inside;
                     if (RemoveOutside)
                         p.Remove = RemovePair.InternalEndStart;
                 }

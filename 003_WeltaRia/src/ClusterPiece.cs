@@ -75,7 +75,7 @@ namespace WeltaRia
       // takes the part number by ref and may overwrite it from text in the primes. The character
       // count it returns is not used here.
       int iCharacterCount = 0;
-      SGFunctions.ReadPartNumber(ref m_alPrimes, ref m_sPartNumber, ref iCharacterCount);
+      SGFunctions.ReadPartNumber(ref m_alPrimes, out m_sPartNumber, out iCharacterCount);
     }
 
     public override string GetSerialization()

@@ -2,8 +2,6 @@ using System;
 using ZALDETIA.CommonLibrary;
 using System.Drawing;
 using System.Collections.Generic;
-using ZALDETIA.ClassLibrary.General;
-using ZALDETIA.WindowClassLibrary;
 
 
 namespace WeltaRia
@@ -2972,7 +2970,7 @@ namespace WeltaRia
                         }
                     }
                 }
-                else if (oBar.GrilleBarType == GrilleBarTypes.Radial)
+                else if (oBar.GrilleBarType == GrilleBarTypes.Radius)
                 {
                     if (tempSeg.SegmentType == SegmentTypes.Radius)
                     {

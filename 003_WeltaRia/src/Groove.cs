@@ -1,12 +1,7 @@
 using System;
 using System.Xml;
 using DorroTo.RenderControl;
-using DorroTo.RenderControl.Layers;
-using DorroTo.RenderControl.Props.Custom.Lighting;
 using DorroTo.RenderControl.Primes;
-using DorroTo.RenderControl.Enums;
-using DorroTo.RenderControl.Treatments;
-using DorroTo.RenderControl.Primes.PropertyItemCreators;
 
 namespace WeltaRia 
 {

@@ -268,7 +268,7 @@ namespace WeltaRia
 
                 // Only MulledVertical Looks are sized. For other configurations the dictionaries
                 // stay empty and the method just clears the action flag.
-                if (m_lookConfiguration == LookConfigurations.MulledVertical && m_width > 0)
+                if (m_lookConfiguration == LookConfigurations.Columns && m_width > 0)
                 {
                     float totalHeight = m_height;
 
@@ -317,7 +317,7 @@ namespace WeltaRia
             }
 
             //This marks the action of FillWindowset as completed
-            m_lookAction = LookStatusFlag.None;
+            m_lookAction = LookStatusFlag.NoAction;
             // BaseLook flags are reset as well; otherwise the LookAction getter would raise the
             // action again straight away.
             this.ResetBaseLookFillFlags();
@@ -340,14 +340,14 @@ namespace WeltaRia
             }
             switch (currentRatio.Type)
             {
-                case RatioTypes.Even:
+                case RatioTypes.EqualSplit:
                     //Each window is of even size
                     for (int i = 0; i < count; i++)
                     {
                         output.Add(totalSize / count);
                     }
                     break;
-                case RatioTypes.Proportional:
+                case RatioTypes.SpecifyRatios:
                     //Each window is of size relative to an array of floats, where each float corresponds to the 
                     //size fraction of that window
                     foreach (float proportion in currentRatio)
@@ -379,7 +379,7 @@ namespace WeltaRia
                         }
                     }
                     break;
-                case RatioTypes.SpecifyFlanker:
+                case RatioTypes.SpecifyFlankers:
                     //A window of specified size for flanker, the remaining space is equally distributed amongst the center and/or other flanker
                     totalSize -= size * 2;
                     for (int i = 0; i < count; i++)
@@ -394,7 +394,7 @@ namespace WeltaRia
                         }
                     }
                     break;
-                case RatioTypes.SpecifyFirst:
+                case RatioTypes.SpecifyLeftOrBottom:
                     //A window of specified size for the first window, the remaining space is equally distributed amongst the remaining windows
                     totalSize -= size;
                     for (int i = 0; i < count; i++)
@@ -409,7 +409,7 @@ namespace WeltaRia
                         }
                     }
                     break;
-                case RatioTypes.SpecifyLast:
+                case RatioTypes.SpecifyRightOrTop:
                     //A window of specified size for the last window, the remaining space is equally distributed amongst the remaining windows
                     totalSize -= size;
                     for (int i = 0; i < count; i++)
@@ -432,7 +432,7 @@ namespace WeltaRia
         public int GetLookRowForWindow(AWindowset lookWindowset, AWindow sourceWindow)
         {
             int row = -1;
-            if (LookConfiguration == LookConfigurations.MulledVertical)
+            if (LookConfiguration == LookConfigurations.Columns)
             {
                 row = GetWindowPositionInLook(lookWindowset, sourceWindow);
             }
@@ -443,7 +443,7 @@ namespace WeltaRia
         public int GetLookColumnForWindow(AWindowset lookWindowset, AWindow sourceWindow)
         {
             int column = -1;
-            if (LookConfiguration == LookConfigurations.MulledHorizontal)
+            if (LookConfiguration == LookConfigurations.Rows)
             {
                 column = GetWindowPositionInLook(lookWindowset, sourceWindow);
             }
@@ -485,7 +485,7 @@ namespace WeltaRia
         public Dictionary<MeasurementTypes, float> GetWindowIdealSizes(AWindow targetWindow)
         {
             Dictionary<MeasurementTypes, float> sizes = new Dictionary<MeasurementTypes, float>();
-            if (m_lookConfiguration == LookConfigurations.MulledVertical)
+            if (m_lookConfiguration == LookConfigurations.Columns)
             {
                 // If the window is not found, the index becomes -2 and GetWindows throws on the
                 // out-of-range index.
@@ -503,8 +503,8 @@ namespace WeltaRia
                 // size dictionary has no entry and the indexer throws.
                 if (basicLookWindowIndex < windowsInBasicLook.Count)
                 {
-                    sizes.Add(MeasurementTypes.FloatWidth, m_baseLookWindowSizes[basicLookIndex][basicLookWindowIndex]);
-                    sizes.Add(MeasurementTypes.FloatHeight, m_baseLookSizes[basicLookIndex]);
+                    sizes.Add(MeasurementTypes.Width, m_baseLookWindowSizes[basicLookIndex][basicLookWindowIndex]);
+                    sizes.Add(MeasurementTypes.Height, m_baseLookSizes[basicLookIndex]);
                 }
             }
             return sizes;
@@ -526,10 +526,10 @@ namespace WeltaRia
                     {
                         case LookConfigurations.Stitched:
                             break;
-                        case LookConfigurations.MulledHorizontal:
+                        case LookConfigurations.Rows:
                             isMatched = (gridPosition.Column == baseLookIndex);
                             break;
-                        case LookConfigurations.MulledVertical:
+                        case LookConfigurations.Columns:
                             isMatched = (gridPosition.Row == baseLookIndex);
                             break;
                         case LookConfigurations.Matrix:
@@ -564,13 +564,13 @@ namespace WeltaRia
                 case RatioTypes.SpecifyCenter:
                     baseLook.SetCenterSize(dimValue);
                     break;
-                case RatioTypes.SpecifyFlanker:
+                case RatioTypes.SpecifyFlankers:
                     baseLook.SetFlankerSize(dimValue);
                     break;
-                case RatioTypes.SpecifyFirst:
+                case RatioTypes.SpecifyLeftOrBottom:
                     baseLook.SetFirstSize(dimValue);
                     break;
-                case RatioTypes.SpecifyLast:
+                case RatioTypes.SpecifyRightOrTop:
                     // SpecifyLast is stored through the second-size setter, and
                     // ValidateRatioSelected checks the same second size for SpecifyLast.
                     baseLook.SetSecondSize(dimValue);
@@ -596,7 +596,7 @@ namespace WeltaRia
             {
                 // Need to check if any BaseLook flagged action, because a "Check Syntax"
                 // concept is used to fill looks, which only checks the main look, which may not be changed at all.
-                if (m_lookAction == LookStatusFlag.None)
+                if (m_lookAction == LookStatusFlag.NoAction)
                 {
                     if (ValidForFill())
                     {
@@ -656,10 +656,10 @@ namespace WeltaRia
                     case LookConfigurations.Stitched:
                         mulls = new MullList();
                         break;
-                    case LookConfigurations.MulledHorizontal:
+                    case LookConfigurations.Rows:
                         mulls = windows[winCounter].TopMulls;
                         break;
-                    case LookConfigurations.MulledVertical:
+                    case LookConfigurations.Columns:
                         mulls = windows[winCounter].RightMulls;
                         break;
                     case LookConfigurations.Matrix:
@@ -689,14 +689,14 @@ namespace WeltaRia
             {
                 case LookConfigurations.Stitched:
                     break;
-                case LookConfigurations.MulledHorizontal:
-                    foreach (Mull mull in sourceWindowset.mulls.FilterByOrientation(MullOrientations.VERTICAL))
+                case LookConfigurations.Rows:
+                    foreach (Mull mull in sourceWindowset.mulls.FilterByOrientation(MullOrientations.Vertical))
                     {
                         mullsObj.Add(mull);
                     }
                     break;
-                case LookConfigurations.MulledVertical:
-                    foreach (Mull mull in sourceWindowset.mulls.FilterByOrientation(MullOrientations.HORIZONTAL))
+                case LookConfigurations.Columns:
+                    foreach (Mull mull in sourceWindowset.mulls.FilterByOrientation(MullOrientations.Horizontal))
                     {
                         mullsObj.Add(mull);
                     }
@@ -712,16 +712,16 @@ namespace WeltaRia
         float GetMullGap(AWindowset sourceWindowset)
         {
             float gap = 0.0f;
-            MullOrientations orientation = MullOrientations.HORIZONTAL;
+            MullOrientations orientation = MullOrientations.Horizontal;
             switch (LookConfiguration)
             {
                 case LookConfigurations.Stitched:
                     break;
-                case LookConfigurations.MulledHorizontal:
-                    orientation = MullOrientations.VERTICAL;
+                case LookConfigurations.Rows:
+                    orientation = MullOrientations.Vertical;
                     break;
-                case LookConfigurations.MulledVertical:
-                    orientation = MullOrientations.HORIZONTAL;
+                case LookConfigurations.Columns:
+                    orientation = MullOrientations.Horizontal;
                     break;
                 case LookConfigurations.Matrix:
                     break;
@@ -741,16 +741,16 @@ namespace WeltaRia
             float gap = 0.0f;
             // The BaseLook's mull orientation here is the reverse of the one used for the Look,
             // because its gaps run across the Look's mull axis.
-            MullOrientations orientation = MullOrientations.VERTICAL;
+            MullOrientations orientation = MullOrientations.Vertical;
             switch (BaseLooks[baseLookIndex].LookConfiguration)
             {
                 case LookConfigurations.Stitched:
                     break;
-                case LookConfigurations.MulledHorizontal:
-                    orientation = MullOrientations.HORIZONTAL;
+                case LookConfigurations.Rows:
+                    orientation = MullOrientations.Horizontal;
                     break;
-                case LookConfigurations.MulledVertical:
-                    orientation = MullOrientations.VERTICAL;
+                case LookConfigurations.Columns:
+                    orientation = MullOrientations.Vertical;
                     break;
                 case LookConfigurations.Matrix:
                     break;
@@ -777,10 +777,10 @@ namespace WeltaRia
                 float key = 0.0f;
                 switch (mullOrientation)
                 {
-                    case MullOrientations.VERTICAL:
+                    case MullOrientations.Vertical:
                         key = mull.StartX;
                         break;
-                    case MullOrientations.HORIZONTAL:
+                    case MullOrientations.Horizontal:
                         key = mull.StartY;
                         break;
                 }
@@ -835,9 +835,9 @@ namespace WeltaRia
             switch (sourceRatio.Type)
             {
                 case RatioTypes.SpecifyCenter:
-                case RatioTypes.SpecifyFlanker:
-                case RatioTypes.SpecifyFirst:
-                case RatioTypes.SpecifyLast:
+                case RatioTypes.SpecifyFlankers:
+                case RatioTypes.SpecifyLeftOrBottom:
+                case RatioTypes.SpecifyRightOrTop:
                     if (specifySize == null || specifySize <= 0)
                     {
                         return false;
@@ -864,8 +864,8 @@ namespace WeltaRia
             {
                 switch (SelectedRatio.Type)
                 {
-                    case RatioTypes.Even:
-                    case RatioTypes.Proportional:
+                    case RatioTypes.EqualSplit:
+                    case RatioTypes.SpecifyRatios:
                         break;
                     case RatioTypes.SpecifyCenter:
                         if (m_specifiedCenterSize <= 0)
@@ -879,7 +879,7 @@ namespace WeltaRia
                             errors.Add(LookRatioValidationError.LookSpecifyCenterInvalidCount);
                         }
                         break;
-                    case RatioTypes.SpecifyFlanker:
+                    case RatioTypes.SpecifyFlankers:
                         if (m_specifiedFlankerSize <= 0)
                         {
                             errors.Add(LookRatioValidationError.SpecifyFlankersInvalidFlankerSize);
@@ -891,7 +891,7 @@ namespace WeltaRia
                             errors.Add(LookRatioValidationError.LookSpecifyFlankersInvalidCount);
                         }
                         break;
-                    case RatioTypes.SpecifyFirst:
+                    case RatioTypes.SpecifyLeftOrBottom:
                         if (m_specifiedFirstSize <= 0)
                         {
                             errors.Add(LookRatioValidationError.SpecifyFirstInvalidSize);
@@ -901,7 +901,7 @@ namespace WeltaRia
                             errors.Add(LookRatioValidationError.LookSpecifyFirstInvalidCount);
                         }
                         break;
-                    case RatioTypes.SpecifyLast:
+                    case RatioTypes.SpecifyRightOrTop:
                         if (m_specifiedSecondSize <= 0)
                         {
                             errors.Add(LookRatioValidationError.SpecifyLastInvalidSize);

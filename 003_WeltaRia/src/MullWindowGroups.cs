@@ -20,11 +20,11 @@ namespace WeltaRia
 	
 		public MullWindowGroups()
 		{
-			windows = new  WindowClassLibrary.WindowList();
+			windows = new  WindowList();
 			// The handler is attached only to the list created here. A list assigned later through
 			// Windows does not get it, so windows added to it are not given their parents.
-			windows.WindowAdded += new WindowClassLibrary.WindowList.OnWindowAddedHandler(OnWindowAdded);
-			mulls = new WindowClassLibrary.MullList();
+			windows.WindowAdded += new WindowList.OnWindowAddedHandler(OnWindowAdded);
+			mulls = new MullList();
 			gID = System.Guid.NewGuid();
 			wrapid = 0;
 			odataaccess = null;
@@ -32,7 +32,7 @@ namespace WeltaRia
 			fStartY = 0;
 			fEndX = 0;
 			fEndY = 0;
-			shape = WindowTypes.None;
+			shape = WindowTypes.NotSet;
 			leadtime = 0;
 			linenumber = 0;
 			oParentWindowGroup = null;
@@ -50,13 +50,13 @@ namespace WeltaRia
 		private double fEndX;
 		private double fEndY;
 		private WindowTypes shape;
-		private WindowClassLibrary.WindowList windows;
-		private WindowClassLibrary.MullList mulls;
+		private WindowList windows;
+		private MullList mulls;
 		
 		private int leadtime;
 		private int linenumber;
 		private string sUserSecurityXML = "";
-		private WindowClassLibrary.ConfigNameValue vConfigNameValues;
+		private ConfigNameValue vConfigNameValues;
 
 		private ZALDETIA.User.clsUser oUser;
 		private bool m_bPricingRan = false;
@@ -97,7 +97,7 @@ namespace WeltaRia
 		private MIREVELWrapping  wrappingdll;
 		private MIREVELLibrary libraryobject;
 	
-		public override ZALDETIA.WindowClassLibrary.MIREVELLibrary LibraryObject
+		public override MIREVELLibrary LibraryObject
 		{
 			get{return libraryobject;}
 			set{libraryobject = value;}
@@ -105,7 +105,7 @@ namespace WeltaRia
 		
 		public sealed override string UserSecurityXML{get{return this.sUserSecurityXML;} set{this.sUserSecurityXML = value;}}
 	
-		public override ZALDETIA.WindowClassLibrary.MIREVELCommon CommonDLL
+		public override MIREVELCommon CommonDLL
 		{
 			get{return commondll;}
 			// Setting the common also hands it this group's mull list. It gets the wrapping
@@ -122,7 +122,7 @@ namespace WeltaRia
 			}
 		}
 
-		public override WindowClassLibrary.MullList Mulls
+		public override MullList Mulls
 		{
 			get{return mulls;}
 			set
@@ -133,7 +133,7 @@ namespace WeltaRia
 			}
 		}
 
-		public override ZALDETIA.WindowClassLibrary.MIREVELWrapping WrappingDLL
+		public override MIREVELWrapping WrappingDLL
 		{
 			get{return wrappingdll;}
 			set
@@ -146,7 +146,7 @@ namespace WeltaRia
 			}
 		}
 
-		public override WindowClassLibrary.ConfigNameValue ConfigNameValues
+		public override ConfigNameValue ConfigNameValues
 		{
 			get{return vConfigNameValues;}
 			set{vConfigNameValues = value;}
@@ -340,7 +340,7 @@ namespace WeltaRia
 		}
 	
 
-		public override WindowClassLibrary.WindowList Windows
+		public override WindowList Windows
 		{
 			get
 			{
@@ -496,7 +496,7 @@ namespace WeltaRia
 						// An item counts when its common logic value is Default or it is visible.
 						// Both the item's own product group and its current answer's product group
 						// feed the date.
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{					
 							if(item.ActiveProductGroup != null)
 							{
@@ -512,7 +512,7 @@ namespace WeltaRia
 					}		
 					foreach (Dimension item in ws.Dimensions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{
 							if(item.ActiveProductGroup != null)
 							{
@@ -533,7 +533,7 @@ namespace WeltaRia
 				{
 					foreach (Dimension item in win.Dimensions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{
 							if(item.ActiveProductGroup != null)
 							{
@@ -551,7 +551,7 @@ namespace WeltaRia
 					{
 						foreach (Question item in qgitem.Questions)						
 						{
-							if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+							if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 							{									
 								if(item.ActiveProductGroup != null)
 								{
@@ -594,7 +594,7 @@ namespace WeltaRia
 					{
 						foreach (Question qitem in item.Questions)						
 						{
-							if(qitem.CommonLogicValue == CommonLogicValues.Default || qitem.Visible == true)
+							if(qitem.CommonLogicValue == CommonLogicValues.Normal || qitem.Visible == true)
 							{							
 								if(qitem.ActiveProductGroup != null)
 								{
@@ -616,7 +616,7 @@ namespace WeltaRia
 				{
 					foreach (Question item in WrapQuestionGroup.Questions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{						
 							if(item.ActiveProductGroup != null)
 							{
@@ -655,7 +655,7 @@ namespace WeltaRia
 
 					foreach (Question item in ws.LayoutQuestions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{					
 							if(item.ActiveProductGroup != null)
 							{
@@ -671,7 +671,7 @@ namespace WeltaRia
 					}		
 					foreach (Dimension item in ws.Dimensions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{
 							if(item.ActiveProductGroup != null)
 							{
@@ -692,7 +692,7 @@ namespace WeltaRia
 				{
 					foreach (Dimension item in win.Dimensions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{
 							if(item.ActiveProductGroup != null)
 							{
@@ -710,7 +710,7 @@ namespace WeltaRia
 					{
 						foreach (Question item in qgitem.Questions)						
 						{
-							if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+							if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 							{									
 								if(item.ActiveProductGroup != null)
 								{
@@ -753,7 +753,7 @@ namespace WeltaRia
 					{
 						foreach (Question qitem in item.Questions)						
 						{
-							if(qitem.CommonLogicValue == CommonLogicValues.Default || qitem.Visible == true)
+							if(qitem.CommonLogicValue == CommonLogicValues.Normal || qitem.Visible == true)
 							{							
 								if(qitem.ActiveProductGroup != null)
 								{
@@ -775,7 +775,7 @@ namespace WeltaRia
 				{
 					foreach (Question item in WrapQuestionGroup.Questions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{						
 							if(item.ActiveProductGroup != null)
 							{
@@ -814,7 +814,7 @@ namespace WeltaRia
 
 					foreach (Question item in ws.LayoutQuestions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{					
 							if(item.ActiveProductGroup != null)
 							{
@@ -830,7 +830,7 @@ namespace WeltaRia
 					}		
 					foreach (Dimension item in ws.Dimensions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{
 							if(item.ActiveProductGroup != null)
 							{
@@ -851,7 +851,7 @@ namespace WeltaRia
 				{
 					foreach (Dimension item in win.Dimensions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{
 							if(item.ActiveProductGroup != null)
 							{
@@ -869,7 +869,7 @@ namespace WeltaRia
 					{
 						foreach (Question item in qgitem.Questions)						
 						{
-							if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+							if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 							{									
 								if(item.ActiveProductGroup != null)
 								{
@@ -912,7 +912,7 @@ namespace WeltaRia
 					{
 						foreach (Question qitem in item.Questions)						
 						{
-							if(qitem.CommonLogicValue == CommonLogicValues.Default || qitem.Visible == true)
+							if(qitem.CommonLogicValue == CommonLogicValues.Normal || qitem.Visible == true)
 							{							
 								if(qitem.ActiveProductGroup != null)
 								{
@@ -934,7 +934,7 @@ namespace WeltaRia
 				{
 					foreach (Question item in WrapQuestionGroup.Questions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{						
 							if(item.ActiveProductGroup != null)
 							{
@@ -975,7 +975,7 @@ namespace WeltaRia
 
 					foreach (Question item in ws.LayoutQuestions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{					
 							if(item.ActiveProductGroup != null)
 							{
@@ -991,7 +991,7 @@ namespace WeltaRia
 					}		
 					foreach (Dimension item in ws.Dimensions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{
 							if(item.ActiveProductGroup != null)
 							{
@@ -1012,7 +1012,7 @@ namespace WeltaRia
 				{
 					foreach (Dimension item in win.Dimensions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{
 							if(item.ActiveProductGroup != null)
 							{
@@ -1030,7 +1030,7 @@ namespace WeltaRia
 					{
 						foreach (Question item in qgitem.Questions)						
 						{
-							if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+							if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 							{									
 								if(item.ActiveProductGroup != null)
 								{
@@ -1073,7 +1073,7 @@ namespace WeltaRia
 					{
 						foreach (Question qitem in item.Questions)						
 						{
-							if(qitem.CommonLogicValue == CommonLogicValues.Default || qitem.Visible == true)
+							if(qitem.CommonLogicValue == CommonLogicValues.Normal || qitem.Visible == true)
 							{							
 								if(qitem.ActiveProductGroup != null)
 								{
@@ -1095,7 +1095,7 @@ namespace WeltaRia
 				{
 					foreach (Question item in WrapQuestionGroup.Questions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{						
 							if(item.ActiveProductGroup != null)
 							{
@@ -1155,7 +1155,7 @@ namespace WeltaRia
 					}		
 					foreach (Dimension item in ws.Dimensions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{
 							if(item.ActiveProductGroup != null)
 							{
@@ -1176,7 +1176,7 @@ namespace WeltaRia
 				{
 					foreach (Dimension item in win.Dimensions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{
 							if(item.ActiveProductGroup != null)
 							{
@@ -1194,7 +1194,7 @@ namespace WeltaRia
 					{
 						foreach (Question item in qgitem.Questions)						
 						{
-							if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+							if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 							{									
 								if(item.ActiveProductGroup != null)
 								{
@@ -1238,7 +1238,7 @@ namespace WeltaRia
 					{
 						foreach (Question qitem in item.Questions)						
 						{
-							if(qitem.CommonLogicValue == CommonLogicValues.Default || qitem.Visible == true)
+							if(qitem.CommonLogicValue == CommonLogicValues.Normal || qitem.Visible == true)
 							{							
 								if(qitem.ActiveProductGroup != null)
 								{
@@ -1260,7 +1260,7 @@ namespace WeltaRia
 				{
 					foreach (Question item in WrapQuestionGroup.Questions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{						
 							if(item.ActiveProductGroup != null)
 							{
@@ -1302,7 +1302,7 @@ namespace WeltaRia
 
 					foreach (Question item in ws.LayoutQuestions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{					
 							if(item.ActiveProductGroup != null)
 							{
@@ -1318,7 +1318,7 @@ namespace WeltaRia
 					}		
 					foreach (Dimension item in ws.Dimensions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{
 							if(item.ActiveProductGroup != null)
 							{
@@ -1339,7 +1339,7 @@ namespace WeltaRia
 				{
 					foreach (Dimension item in win.Dimensions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{
 							if(item.ActiveProductGroup != null)
 							{
@@ -1357,7 +1357,7 @@ namespace WeltaRia
 					{
 						foreach (Question item in qgitem.Questions)						
 						{
-							if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+							if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 							{									
 								if(item.ActiveProductGroup != null)
 								{
@@ -1400,7 +1400,7 @@ namespace WeltaRia
 					{
 						foreach (Question qitem in item.Questions)						
 						{
-							if(qitem.CommonLogicValue == CommonLogicValues.Default || qitem.Visible == true)
+							if(qitem.CommonLogicValue == CommonLogicValues.Normal || qitem.Visible == true)
 							{							
 								if(qitem.ActiveProductGroup != null)
 								{
@@ -1422,7 +1422,7 @@ namespace WeltaRia
 				{
 					foreach (Question item in WrapQuestionGroup.Questions)						
 					{
-						if(item.CommonLogicValue == CommonLogicValues.Default || item.Visible == true)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{						
 							if(item.ActiveProductGroup != null)
 							{
@@ -1449,7 +1449,7 @@ namespace WeltaRia
 		/// Update the temp date based on filter and min/max dates of current Product Group
 		/// </summary>
 		public void UpdateStartStopDate(ref DateTime tempDate, DateTime compareDate, 
-			ProductGroups.FilteringTypes filterType, bool isStartDate)
+			ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes filterType, bool isStartDate)
 		{
 			// Start dates narrow the window to the latest start seen: tempDate only moves forward.
 			// Example: running value 1 Mar, candidate 15 Mar gives 15 Mar; a later candidate of 10
@@ -1458,8 +1458,8 @@ namespace WeltaRia
 			{
 				// Only Exclude and Include filter types take part; any other filter type leaves
 				// tempDate unchanged.
-				if(filterType == ProductGroups.FilteringTypes.Exclude || 
-					filterType == ProductGroups.FilteringTypes.Include)
+				if(filterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.RemovedByCentralizedProductRules || 
+					filterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.ShowedByCentralizedProductRules)
 				{
 					if(tempDate < compareDate)
 					{
@@ -1472,8 +1472,8 @@ namespace WeltaRia
 				// Stop dates narrow the window to the earliest stop seen: tempDate only moves
 				// backward. A candidate equal to DateTime.MinValue counts as unset and is ignored,
 				// so it can never pull the stop date down to the minimum.
-				if(filterType == ProductGroups.FilteringTypes.Exclude || 
-					filterType == ProductGroups.FilteringTypes.Include)
+				if(filterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.RemovedByCentralizedProductRules || 
+					filterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.ShowedByCentralizedProductRules)
 				{
 					if(compareDate > DateTime.MinValue && tempDate > compareDate)	// unset stop dates are skipped
 					{
@@ -1533,7 +1533,7 @@ namespace WeltaRia
 
 		public override bool UnableToDrawMe()
 		{
-			WindowClassLibrary.WindowList wl = Windows;
+			WindowList wl = Windows;
 			// A group with no windows counts as undrawable, as does one where any single window
 			// cannot draw.
 			if (wl.Count == 0)

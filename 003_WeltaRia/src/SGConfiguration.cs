@@ -1,8 +1,5 @@
 using System.Drawing;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.DataAccessLibrary;
-using ZALDETIA.StockprodDataAccess;
-using ZALDETIA.StockprodClassLibrary;
 
 namespace WeltaRia
 {

@@ -59,8 +59,8 @@ namespace WeltaRia
 
          // Both pieces are extended and both pairs removed before SetWidth, so the offset is taken
          // from the settings written here.
-         Generator.Extend = ExtendFrom.BOTH_PIECES;
-         Generator.Remove = RemovePair.BOTH;
+         Generator.Extend = ExtendFrom.Both;
+         Generator.Remove = RemovePair.Both;
          Generator.Width = Dimension;
 
          Generator.Tag = "GenerateGlass";
@@ -157,8 +157,8 @@ namespace WeltaRia
             box = new Box(BoxnoChannel,oSG.RD);
             if(box != null)
             {
-                box.Truncation.Remove = RemovePair.BOTH;
-                box.Truncation.Extend = ExtendFrom.BOTH_PIECES;
+                box.Truncation.Remove = RemovePair.Both;
+                box.Truncation.Extend = ExtendFrom.Both;
                 box.Width = CamingHeartlineWidth/2;
                 BoxnoChannel = box.PC;
             }
@@ -168,8 +168,8 @@ namespace WeltaRia
                 // Inner caming keeps both sides (Remove NONE), so glass lies on each side of a
                 // lead. The box border (Remove BOTH, above) keeps one side only.
                 originalcaming.Width = CamingHeartlineWidth;
-                originalcaming.Truncation.Remove = RemovePair.NONE;
-                originalcaming.Truncation.Extend = ExtendFrom.BIG_PIECE;
+                originalcaming.Truncation.Remove = RemovePair.None;
+                originalcaming.Truncation.Extend = ExtendFrom.BigPiece;
                 Caming3Div2noChannel = originalcaming.PC;
             }
             
@@ -242,7 +242,7 @@ namespace WeltaRia
                     oPiece.GetOrigin(out center);
                     lcontainercenterline.AddPrime(center);
 
-                    if (oPiece.Remove == RemovePair.NONE)
+                    if (oPiece.Remove == RemovePair.None)
                     {
                         if (oPiece.Pair.Count >= 1 && oPiece.Pair[0] != null)
                             layer.AddPrime(oPiece.Pair[0]);
@@ -358,16 +358,16 @@ namespace WeltaRia
                 originalcaming.Truncation.PieceList.AddRange(oLoopCaming.Truncation.PieceList.ToArray());
             }
             originalcaming.Width = CamingHeartlineWidth;
-            originalcaming.Truncation.Remove = RemovePair.NONE;
-            originalcaming.Truncation.Extend = ExtendFrom.BIG_PIECE;
+            originalcaming.Truncation.Remove = RemovePair.None;
+            originalcaming.Truncation.Extend = ExtendFrom.BigPiece;
 
             // The outer caming is given half the heartline width and keeps one side only, in the
             // same way as the box border in GenerateGlass.
             if (originalcaming.OuterCaming != null)
             {
                 originalcaming.OuterCaming.Width = CamingHeartlineWidth / 2;
-                originalcaming.OuterCaming.Truncation.Remove = RemovePair.BOTH;
-                originalcaming.OuterCaming.Truncation.Extend = ExtendFrom.BOTH_PIECES;
+                originalcaming.OuterCaming.Truncation.Remove = RemovePair.Both;
+                originalcaming.OuterCaming.Truncation.Extend = ExtendFrom.Both;
                 originalcaming.Truncation.PieceList.AddRange(originalcaming.OuterCaming.Truncation.PieceList.ToArray());
                 foreach (LayerContainer oLayer in originalcaming.OuterCaming.PC.oLayers)
                 {
@@ -413,7 +413,7 @@ namespace WeltaRia
                     oPiece.GetOrigin(out center);
                     lcontainercenterline.AddPrime(center);
 
-                    if (oPiece.Remove == RemovePair.NONE)
+                    if (oPiece.Remove == RemovePair.None)
                     {
                         if (oPiece.Pair.Count >= 1 && oPiece.Pair[0] != null)
                             layer.AddPrime(oPiece.Pair[0]);

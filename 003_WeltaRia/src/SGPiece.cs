@@ -272,7 +272,7 @@ namespace WeltaRia
 				}
 
 			//Read the Part Number and set the index of the Part number.
-			SGFunctions.ReadPartNumber(ref m_alPrimes, ref m_sPartNumber, ref m_iPartNumberIndex);
+			SGFunctions.ReadPartNumber(ref m_alPrimes, out m_sPartNumber, out m_iPartNumberIndex);
 		}
 		
 		/// <summary>

@@ -1,7 +1,4 @@
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.DataAccessLibrary;
-using ZALDETIA.StockprodDataAccess;
-using ZALDETIA.StockprodClassLibrary;
 namespace WeltaRia
 {
 	/// <summary>

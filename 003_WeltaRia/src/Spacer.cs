@@ -219,7 +219,7 @@ namespace WeltaRia
 			m_sThickness = "";
 			// Limitation type and width come from the layer. They are filled by reference rather
 			// than defaulted to empty like the other text fields.
-			SGFunctions.GetTypeWidthLimitation(oLC, ref m_sLimitationType, ref m_sLimitationWidth);
+			SGFunctions.GetTypeWidthLimitation(oLC, out m_sLimitationType, out m_sLimitationWidth);
 
 			//
 			// Get the bounding box for the spacer
@@ -248,7 +248,7 @@ namespace WeltaRia
 			// Copy the truncation information to the spacer object
 			// The spacer is the owner of the truncation.
 			//
-			m_oT = new SpacerTruncation(oPC, oRD, ExtendFrom.CENTER, true, TruncationPiece.ParentTypes.SPACER);
+			m_oT = new SpacerTruncation(oPC, oRD, ExtendFrom.Center, true, TruncationPiece.ParentTypes.Spacer);
 			// The parent link is set after construction so the truncation can reach back to this
 			// spacer.
 			m_oT.Parent = this;			

@@ -119,7 +119,7 @@ namespace WeltaRia
 						}
 					}
 				}break;
-				case WindowTypes.Oval:
+				case WindowTypes.FullOval:
 				{
 					// Same as HCenter but vertical; the oval is split left and right when it has
 					// fewer than six pieces.
@@ -153,7 +153,7 @@ namespace WeltaRia
 								this.m_oRD,
 								this.m_eExtendFrom,
 								false,
-								TruncationPiece.ParentTypes.None);
+								TruncationPiece.ParentTypes.Default);
 			oSPTiles.Width = this.m_fWidth;
 			oSPTiles.ReferencePoint = this.m_oReferencePoint;
 			oSPTiles.Remove = this.m_eRemovePair;
@@ -234,7 +234,7 @@ namespace WeltaRia
 			{
 				// Consecutive arcs share a group number; each non-arc bumps the counter, so a run
 				// of arcs that is broken by other pieces starts a new group.
-				if( tp.GetPieceType().Equals(TruncationPiece.Type.DrawArc) == true )
+				if( tp.GetPieceType().Equals(TruncationPiece.Type.Radius) == true )
 				{
 					tp.Group = iLastGroup;
 				}
@@ -253,9 +253,9 @@ namespace WeltaRia
 				TruncationGroup tg = (TruncationGroup)this.m_alGroupList[0];
 				TruncationGroup ntg = (TruncationGroup)this.m_alGroupList[this.m_alGroupList.Count-1];
 
-				if( ((TruncationPiece)tg.Pieces[0]).GetPieceType().Equals(TruncationPiece.Type.DrawArc) )
+				if( ((TruncationPiece)tg.Pieces[0]).GetPieceType().Equals(TruncationPiece.Type.Radius) )
 				{
-					if( ((TruncationPiece)ntg.Pieces[0]).GetPieceType().Equals(TruncationPiece.Type.DrawArc) )
+					if( ((TruncationPiece)ntg.Pieces[0]).GetPieceType().Equals(TruncationPiece.Type.Radius) )
 					{
 						tg.Number = ntg.Number;
 					}
@@ -271,11 +271,11 @@ namespace WeltaRia
 					if( this.IsSuperSpacer() )
 						GroupRadiusNeighbors();
 				}break;
-				case WindowTypes.Radius:
+				case WindowTypes.HalfRound:
 				{
 					GroupRadiusNeighbors();
 				}break;
-				case WindowTypes.Oval:
+				case WindowTypes.FullOval:
 				{
 					// The centre line is moved 0.5 left so arcs lying right on the middle still
 					// count as the right half, group 2.
@@ -496,20 +496,20 @@ namespace WeltaRia
 					for(int j = 0; j < 2; j++)
 					{
 						iP[i, j] = PrimeHelper.DoTheyIntersect(oObject, cpFriend.Pair[j],
-										ref pP[i, j, 0], ref pP[i, j, 1], ref fC[i, j], this.m_fTolerance);
+										out pP[i, j, 0], out pP[i, j, 1], out fC[i, j], this.m_fTolerance);
 					}
 
 					// True when pair member i meets the friend's first member but not its second;
 					// only values at or below Cross count as a hit.
-					bSameCheck[i] = iP[i, 0] <= IntersectPoint.Cross && !(iP[i, 1] > IntersectPoint.Cross);
+					bSameCheck[i] = iP[i, 0] <= IntersectPoint.OnBoth && !(iP[i, 1] > IntersectPoint.OnBoth);
 				}
                   
 				// a Cross means it hit in the middle of one of the truncation pieces, so we
 				// need to truncate at both ends.
-				if(		iP[0, 0] <= IntersectPoint.Cross &&
-						iP[0, 1] <= IntersectPoint.Cross &&
-						iP[1, 0] <= IntersectPoint.Cross &&
-						iP[1, 1] <= IntersectPoint.Cross   )
+				if(		iP[0, 0] <= IntersectPoint.OnBoth &&
+						iP[0, 1] <= IntersectPoint.OnBoth &&
+						iP[1, 0] <= IntersectPoint.OnBoth &&
+						iP[1, 1] <= IntersectPoint.OnBoth   )
 				{
 					// edge = point touching the edge, theoretically see through to the truncation piece
 					// Cross = point within the bound of the truncation piece
@@ -517,7 +517,7 @@ namespace WeltaRia
 					PointF oTPIS = pP[0, 0, (int)iP[0,0]].X<pP[0, 0, (int)iP[0,1]].X?pP[0, 0, (int)iP[0,0]]:pP[0, 0, (int)iP[0,1]];
 					int iClosePoint = 0;
 					PointF oTP2IS = new PointF(0, 0);
-					DorroTo.RenderControl.Primes.PrimeHelper.FindClosestEnd(cpSelf.Pair[0], oTPIS, ref oTP2IS, ref iClosePoint);
+					DorroTo.RenderControl.Primes.PrimeHelper.FindClosestEnd(cpSelf.Pair[0], oTPIS, out oTP2IS, out iClosePoint);
 
 					// Only truncate when that point lies within two thicknesses of an end;
 					// otherwise fall through to the intended-truncation pass below.
@@ -543,7 +543,7 @@ namespace WeltaRia
 								// find out which point matters...
 								if(cpFriend.Pair[i1] is DorroTo.RenderControl.Primes.DrawLine)
 								{
-									DorroTo.RenderControl.Primes.PrimeHelper.FindClosestEnd(cpFriend.Pair[i1], oMTPIS, ref oTP2IS, ref iClosePoint);
+									DorroTo.RenderControl.Primes.PrimeHelper.FindClosestEnd(cpFriend.Pair[i1], oMTPIS, out oTP2IS, out iClosePoint);
 								}
 								
 								// first attempt
@@ -554,7 +554,7 @@ namespace WeltaRia
 
 						for(int i1 = 0; i1 < 2; i1++)
 						{
-							DorroTo.RenderControl.Primes.PrimeHelper.FindClosestEnd(cpSelf.Pair[i1], oTPIS, ref oTP2IS, ref iClosePoint);
+							DorroTo.RenderControl.Primes.PrimeHelper.FindClosestEnd(cpSelf.Pair[i1], oTPIS, out oTP2IS, out iClosePoint);
 
 							// Only ends falling outside the container limits are cut back, and
 							// each is cut to whichever of its two hits lies nearer.
@@ -573,8 +573,8 @@ namespace WeltaRia
 					}
 
 				}// end: if(iP[0][0] == IntersectPoint.Cross....
-				else if( iP[0, 0] == IntersectPoint.Both && iP[0, 1] == IntersectPoint.Both &&
-						 iP[1, 0] == IntersectPoint.Both && iP[1, 1] == IntersectPoint.Both)
+				else if( iP[0, 0] == IntersectPoint.OnBoth && iP[0, 1] == IntersectPoint.OnBoth &&
+						 iP[1, 0] == IntersectPoint.OnBoth && iP[1, 1] == IntersectPoint.OnBoth)
 				{
 					///////////////////////////////////////
 					// so... we can truncate now.
@@ -593,7 +593,7 @@ namespace WeltaRia
 							for(int j = 0; j < 2; j++)
 							{
 								PointF oMTPIS1 = pP[1, i, j];
-								DorroTo.RenderControl.Primes.PrimeHelper.FindClosestEnd(cpFriend.Pair[i], oMTPIS1, ref oTP1IS, ref iArcClosePoint);
+								DorroTo.RenderControl.Primes.PrimeHelper.FindClosestEnd(cpFriend.Pair[i], oMTPIS1, out oTP1IS, out iArcClosePoint);
 								float oMM = 0.0f;
 								// The arc parameter at the hit point is read back so the friend is
 								// cut at its position along the arc rather than by the line value.
@@ -623,12 +623,12 @@ namespace WeltaRia
 					{
 						int iPoint = 0;
 						bool bSet = false;
-						if( iP[i, j] == IntersectPoint.Edge ) // bassed on the definition... is it a point of the identity?
+						if( iP[i, j] == IntersectPoint.Fail ) // bassed on the definition... is it a point of the identity?
 						{
 							iPoint = 0;
 							bSet = true;
 						}
-						if( iP[i, j] == IntersectPoint.Cross )
+						if( iP[i, j] == IntersectPoint.OnBoth )
 						{
 							iPoint = 1;
 							bSet = true;
@@ -664,18 +664,18 @@ namespace WeltaRia
 					for(int j = 0; j < 2; j++)
 					{
 						// Edge means touching or collinear, Cross means it hits within the piece... we need to truncate
-						if( iP[i, j] <= IntersectPoint.Cross )
+						if( iP[i, j] <= IntersectPoint.OnBoth )
 						{
 							if( cpSelf.Pair[i] is DorroTo.RenderControl.Primes.DrawLine )
 							{
-								DorroTo.RenderControl.Primes.PrimeHelper.FindClosestEnd(cpSelf.Pair[i], pP[i, j, (int)iP[i, j]], ref oEndPoint, ref iPieceClosePoint);	
+								DorroTo.RenderControl.Primes.PrimeHelper.FindClosestEnd(cpSelf.Pair[i], pP[i, j, (int)iP[i, j]], out oEndPoint, out iPieceClosePoint);	
 								cpSelf.SetTruncationInfo(i, iPieceClosePoint, pP[i, j, (int)iP[i, j]], fC[i, j], distance);	
 							}
 							else if(cpSelf.Pair[i] is DorroTo.RenderControl.Primes.DrawArc)
 							{
 								// Both branches pass the same arguments, so the result of
 								// GetPointOnPiece only fills iPieceClosePoint and oOTP.
-								if( this.GetPointOnPiece(cpSelf.Pair[i], cpFriend, ref iPieceClosePoint, ref oOTP) == true )
+								if( this.GetPointOnPiece(cpSelf.Pair[i], cpFriend, out iPieceClosePoint, out oOTP) == true )
 									cpSelf.SetTruncationInfo(false, true, i, iPieceClosePoint, pP[i, j, (int)iP[i, j]], fC[i, j], distance);
 								else
 									cpSelf.SetTruncationInfo(false, true, i, iPieceClosePoint, pP[i, j, (int)iP[i, j]], fC[i, j], distance);
@@ -721,7 +721,7 @@ namespace WeltaRia
                     for (int j = 0; j < 2; j++) //only compare the 2 pairs.
 					{
 						IntersectPoint oIP = PrimeHelper.DoTheyIntersect(oPair, cpFriend.Pair[j], 
-															ref oP1, ref oP2, ref fCU, 0.008f);
+															out oP1, out oP2, out fCU, 0.008f);
 						System.Drawing.PointF toP = System.Drawing.PointF.Empty;
 						System.Drawing.PointF toP2 = System.Drawing.PointF.Empty;
 						// The piece type is matched by its full type name string, so any other
@@ -730,11 +730,11 @@ namespace WeltaRia
 						{
 							case "DorroTo.RenderControl.Primes.DrawLine":
 							{
-								if( oIP == IntersectPoint.Edge )
+								if( oIP == IntersectPoint.Fail )
 									toP = oP1;
-								else if( oIP == IntersectPoint.Cross )
+								else if( oIP == IntersectPoint.OnBoth )
 									toP = oP2;
-								else if( oIP == IntersectPoint.Both )
+								else if( oIP == IntersectPoint.OnBoth )
 								{
 									toP = oP1;
 									toP2 = oP2;
@@ -745,11 +745,11 @@ namespace WeltaRia
 
 							case "DorroTo.RenderControl.Primes.DrawArc":
 							{
-								if ( oIP == IntersectPoint.Edge )
+								if ( oIP == IntersectPoint.Fail )
 									toP = oP1;
-								else if( oIP == IntersectPoint.Cross )
+								else if( oIP == IntersectPoint.OnBoth )
 									toP = oP2;
-								else if( oIP == IntersectPoint.Both )
+								else if( oIP == IntersectPoint.OnBoth )
 								{
 									toP = oP1;
 									toP2 = oP2;
@@ -762,7 +762,7 @@ namespace WeltaRia
 								continue;
 						}
 
-						DorroTo.RenderControl.Primes.PrimeHelper.FindClosestEnd(oPair, toP, ref oP, ref iClosePoint);
+						DorroTo.RenderControl.Primes.PrimeHelper.FindClosestEnd(oPair, toP, out oP, out iClosePoint);
 						// Arcs take the parameter measured along the arc; lines use the value
 						// returned by the intersection test.
 						if( sPieceType == "DorroTo.RenderControl.Primes.DrawArc" )
@@ -776,7 +776,7 @@ namespace WeltaRia
 						// A Both result gives a second point, and that end is cut too.
 						if( !toP2.IsEmpty )
 						{
-							DorroTo.RenderControl.Primes.PrimeHelper.FindClosestEnd(oPair, toP2, ref oP, ref iClosePoint);					
+							DorroTo.RenderControl.Primes.PrimeHelper.FindClosestEnd(oPair, toP2, out oP, out iClosePoint);					
 							cpSelf.SetTruncationInfo(i, iClosePoint, toP2, fCU, distance);
 						}
 					}//end_cpSelf.Pair[J]...

@@ -751,7 +751,7 @@ namespace WeltaRia
             // Each backer layer replaces m_oBacker, so the last backer container wins. A shape set
             // earlier is carried over unless it is None.
             m_oBacker = new Backer(oTempPC, m_oRD);
-            if (this.m_eWindowShape != WindowTypes.None)
+            if (this.m_eWindowShape != WindowTypes.NotSet)
               m_oBacker.WindowShape = this.m_eWindowShape;
           }
 
@@ -1794,7 +1794,7 @@ namespace WeltaRia
       if (!bReturn)
       {
         Limitations oL = new Limitations();
-        oL.LimitationType = LimitationTypes.LoadData;
+        oL.LimitationType = LimitationTypes.Configuration;
         oL.LimitationLevel = LimitationLevels.Error;
         
         if (part != null)
@@ -1838,7 +1838,7 @@ namespace WeltaRia
       else
       {
         Limitations oL = new Limitations();
-        oL.LimitationType = LimitationTypes.LoadData;
+        oL.LimitationType = LimitationTypes.Configuration;
         oL.LimitationLevel = LimitationLevels.Error;
 
         oL.ReferenceToSource = null;

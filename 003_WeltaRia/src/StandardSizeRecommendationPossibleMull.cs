@@ -99,7 +99,7 @@ namespace WeltaRia
         public StandardSizeRecommendationPossibleMull()
         {
             // A default instance has type Invalid, no option or answer, and value 0.
-            m_type = MullTypes.Invalid;
+            m_type = MullTypes.None;
             m_option = null;
             m_answer = null;
             m_value = 0;

@@ -27,7 +27,7 @@ namespace WeltaRia
             // MirrorY is passed to every tracked change below so the helper can apply the group's
             // mirror settings; the query result is not used to skip that.
             bool MirrorY = false;
-            bool MirrorSettingsExist = HelperObject.GetMirrorSettings(ref MirrorX, ref MirrorY);
+            bool MirrorSettingsExist = HelperObject.GetMirrorSettings(out MirrorX, out MirrorY);
 
             #region First Syncronize the properties
 
@@ -55,11 +55,11 @@ namespace WeltaRia
             }
             // The type change is tracked before the option and the value, and before the answer
             // lookup below, which keys on TargetMull.MullType.
-            HelperObject.TrackMullTypeChange(SourceMull.MullType, MirrorY, true, AnsweredBy.OrderConverter);
+            HelperObject.TrackMullTypeChange(SourceMull.MullType, MirrorY, true, AnsweredBy.Code);
             //Make sure source mull has an option or else GMD will throw a null reference exception
             if (SourceMull.SelectedMullOption != null)
             {
-                HelperObject.TrackMullOptionChange(SourceMull.SelectedMullOption.MullID, MirrorY, true, AnsweredBy.OrderConverter);
+                HelperObject.TrackMullOptionChange(SourceMull.SelectedMullOption.MullID, MirrorY, true, AnsweredBy.Code);
             }
             #endregion First Syncronize the properties
 
@@ -75,7 +75,7 @@ namespace WeltaRia
                         MullAnswer oMullAns = TargetMull.Answers.FindByMullTypeBackendName(TargetMull.MullType, SourceMull.CurrentAnswer.BackendName);
                         if ((oMullAns != null) && oMullAns.Visible)
                         {
-                            HelperObject.TrackMullValueChange(oMullAns, MirrorY, true, AnsweredBy.OrderConverter);
+                            HelperObject.TrackMullValueChange(oMullAns, MirrorY, true, AnsweredBy.Code);
                         }
                         else
                         {
@@ -92,31 +92,31 @@ namespace WeltaRia
                             // which may be a hidden match or null.
                             if (oMullAns != null)
                             {
-                                HelperObject.TrackMullValueChange(oMullAns, MirrorY, true, AnsweredBy.OrderConverter);
+                                HelperObject.TrackMullValueChange(oMullAns, MirrorY, true, AnsweredBy.Code);
                             }
                             else
                             {
                                 // Passing null tracks an empty answer on the target.
-                                HelperObject.TrackMullValueChange(null as MullAnswer, MirrorY, true, AnsweredBy.OrderConverter);
+                                HelperObject.TrackMullValueChange(null as MullAnswer, MirrorY, true, AnsweredBy.Code);
                             }
                         }
                     }
                     break;
                 // Numeric mulls take the source value as is.
-                case MullQuestionTypes.RangedNumeric:
-                    HelperObject.TrackMullValueChange(SourceMull.Value, MirrorY, true, AnsweredBy.OrderConverter);
+                case MullQuestionTypes.FreeNumeric:
+                    HelperObject.TrackMullValueChange(SourceMull.Value, MirrorY, true, AnsweredBy.Code);
                     break;
                 // Mixed mulls prefer a visible answer with the same backend name and fall back to
                 // the source's numeric value.
-                case MullQuestionTypes.Mixed:
+                case MullQuestionTypes.MultiChoiceAndFree:
                     MullAnswer oMullAnswer = TargetMull.Answers.FindByMullTypeBackendName(TargetMull.MullType, SourceMull.CurrentAnswer.BackendName);
                     if ((oMullAnswer != null) && oMullAnswer.Visible)
                     {
-                        HelperObject.TrackMullValueChange(oMullAnswer, MirrorY, true, AnsweredBy.OrderConverter);
+                        HelperObject.TrackMullValueChange(oMullAnswer, MirrorY, true, AnsweredBy.Code);
                     }
                     else
                     {
-                        HelperObject.TrackMullValueChange(SourceMull.Value, MirrorY, true, AnsweredBy.OrderConverter);
+                        HelperObject.TrackMullValueChange(SourceMull.Value, MirrorY, true, AnsweredBy.Code);
                     }
                     break;
             }

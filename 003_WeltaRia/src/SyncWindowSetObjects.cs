@@ -29,7 +29,7 @@ namespace WeltaRia
                 AWindowset oWS = oWG.WindowSets[i];
                 // Any window set of this stacking type in the group blocks call-width sync, even
                 // one that is not the first.
-                if (oWS.StackingType == StackingTypes.CENTER_DUAL_MULL_WITH_ONE_WINDOW)
+                if (oWS.StackingType == StackingTypes.CenterDualMullWithOneWindow)
                 {   //no such thing as width callouts on single windows on dual mulls.
                     return false;
                 }
@@ -56,7 +56,7 @@ namespace WeltaRia
                     hasWidthCall = false;
                     foreach (Dimension oDim in oAW.Dimensions)
                     {
-                        if (oDim.Visible && oDim.MeasurementKind == MeasurementTypes.WIDTH)
+                        if (oDim.Visible && oDim.MeasurementKind == MeasurementTypes.Width)
                         {
                             if (oDim.CurrentAnswer == null)
                             {
@@ -117,7 +117,7 @@ namespace WeltaRia
                 {
                     // Only the first visible height dimension of each window is judged. Once it
                     // passes, the break at 110 ignores any later height dimensions.
-                    if (oDim.Visible && oDim.MeasurementKind == MeasurementTypes.HEIGHT)
+                    if (oDim.Visible && oDim.MeasurementKind == MeasurementTypes.Height)
                     {
                         if (oDim.CurrentAnswer == null)
                         {
@@ -197,7 +197,7 @@ namespace WeltaRia
             {
             
                 OverrideMappingQuestionParameters oOverrideMappingQuestionParameters = new OverrideMappingQuestionParameters();
-                oOverrideMappingQuestionParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WINDOWSET;
+                oOverrideMappingQuestionParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.LayoutQuestion;
                 oOverrideMappingQuestionParameters.SourceQuestions = ASource.LayoutQuestions;
                 oOverrideMappingQuestionParameters.SourceWindowSet = ASource;
                 oOverrideMappingQuestionParameters.SynchronizationContext = Context;
@@ -225,7 +225,7 @@ namespace WeltaRia
                             {
                                 OverrideMappingQuestionAnswerParameters oOverrideMappingQuestionAnswerParameters = new OverrideMappingQuestionAnswerParameters();
                                 oOverrideMappingQuestionAnswerParameters.PerformSynchronization = true;
-                                oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WINDOWSET;
+                                oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.LayoutQuestion;
                                 oOverrideMappingQuestionAnswerParameters.SynchronizationContext = Context;
                                 oOverrideMappingQuestionAnswerParameters.SourceWindowSet = ASource;
                                 oOverrideMappingQuestionAnswerParameters.TargetWindowSet = ATarget;
@@ -239,7 +239,7 @@ namespace WeltaRia
                                 {
                                     switch (oTargetLQ.QuestionType)
                                     {
-                                        case QuestionTypes.SINGLE_SELECT:
+                                        case QuestionTypes.MultiChoiceNumeric:
                                             if (oSourceLQ.CurrentAnswer == null)
                                             {
                                                 // This continue moves to the next mapped target, so
@@ -269,7 +269,7 @@ namespace WeltaRia
                                             }
                                             oTargetLQ.AnsweredBy = oSourceLQ.AnsweredBy;
                                             break;
-                                        case QuestionTypes.MULTI_SELECT:
+                                        case QuestionTypes.MultiChoiceText:
                                             if (oSourceLQ.CurrentAnswer == null)
                                             {
                                                 continue;
@@ -297,11 +297,11 @@ namespace WeltaRia
                                             }
                                             oTargetLQ.AnsweredBy = oSourceLQ.AnsweredBy;
                                             break;
-                                        case QuestionTypes.NUMERIC:
+                                        case QuestionTypes.FreeNumeric:
                                             oTargetLQ.CurrentFloatValue = oSourceLQ.CurrentFloatValue;
                                             oTargetLQ.AnsweredBy = oSourceLQ.AnsweredBy;
                                             break;
-                                        case QuestionTypes.TEXT:
+                                        case QuestionTypes.FreeText:
                                             oTargetLQ.CurrentStringValue = oSourceLQ.CurrentStringValue;
                                             oTargetLQ.AnsweredBy = oSourceLQ.AnsweredBy;
                                             break;
@@ -319,7 +319,7 @@ namespace WeltaRia
                             if (oTargetLQ.BackendName == oSourceLQ.BackendName && oTargetLQ.SyncOnSeriesChange)
                             {
                                 OverrideMappingQuestionAnswerParameters oOverrideMappingQuestionAnswerParameters = new OverrideMappingQuestionAnswerParameters();
-                                oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WINDOWSET;
+                                oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.LayoutQuestion;
                                 oOverrideMappingQuestionAnswerParameters.SourceQuestion = oSourceLQ;
                                 oOverrideMappingQuestionAnswerParameters.TargetQuestion = oTargetLQ;
                                 oOverrideMappingQuestionAnswerParameters.SourceWindowSet = ASource;
@@ -335,7 +335,7 @@ namespace WeltaRia
                                 }
                                 switch (oTargetLQ.QuestionType)
                                 {
-                                    case QuestionTypes.SINGLE_SELECT:
+                                    case QuestionTypes.MultiChoiceNumeric:
                                         // A missing source answer leaves the switch. The target
                                         // keeps both its answer and its AnsweredBy.
                                         if (oSourceLQ.CurrentAnswer == null)
@@ -361,7 +361,7 @@ namespace WeltaRia
                                         }
                                         oTargetLQ.AnsweredBy = oSourceLQ.AnsweredBy;
                                         break;
-                                    case QuestionTypes.MULTI_SELECT:
+                                    case QuestionTypes.MultiChoiceText:
                                         if (oSourceLQ.CurrentAnswer == null)
                                         {
                                             break;
@@ -385,12 +385,12 @@ namespace WeltaRia
                                         }
                                         oTargetLQ.AnsweredBy = oSourceLQ.AnsweredBy;
                                         break;
-                                    case QuestionTypes.NUMERIC:
+                                    case QuestionTypes.FreeNumeric:
                                         // Numeric and text values are copied together with
                                         // AnsweredBy through the combined setter.
                                         oTargetLQ.SetCurrentFloatValueAndAnsweredBy(oSourceLQ.CurrentFloatValue, oSourceLQ.AnsweredBy);
                                         break;
-                                    case QuestionTypes.TEXT:
+                                    case QuestionTypes.FreeText:
                                         oTargetLQ.SetCurrentStringValueAndAnsweredBy(oSourceLQ.CurrentStringValue, oSourceLQ.AnsweredBy);
                                         break;
                                 }
@@ -417,13 +417,13 @@ namespace WeltaRia
 
             // DO_NOT_CHANGE on either side blocks the facing copy. The target keeps its own
             // facing.
-            if (ATarget.Facing != FacingTypes.DO_NOT_CHANGE && ASource.Facing != FacingTypes.DO_NOT_CHANGE)
+            if (ATarget.Facing != FacingTypes.DoNotChange && ASource.Facing != FacingTypes.DoNotChange)
             {
                 ATarget.Facing = ASource.Facing;
             }
 
             OverrideMappingDimensionParameters oOverrideMappingDimensionParameters = new OverrideMappingDimensionParameters();
-            oOverrideMappingDimensionParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.DIMENSION;
+            oOverrideMappingDimensionParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WindowDimension;
             oOverrideMappingDimensionParameters.SourceDimensions = ASource.Dimensions;
             oOverrideMappingDimensionParameters.TargetDimensions = ATarget.Dimensions;
             oOverrideMappingDimensionParameters.SourceWindowSet = ASource;
@@ -452,7 +452,7 @@ namespace WeltaRia
                     if (oTargetDimension.BackendName == oSourceDimension.BackendName || bMatched)
                     {
                         OverrideMappingDimensionAnswerParameters oOverrideMappingDimensionAnswerParameters = new OverrideMappingDimensionAnswerParameters();
-                        oOverrideMappingDimensionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.DIMENSION;
+                        oOverrideMappingDimensionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WindowDimension;
                         oOverrideMappingDimensionAnswerParameters.SourceDimension = oSourceDimension;
                         oOverrideMappingDimensionAnswerParameters.TargetDimension = oTargetDimension;
                         oOverrideMappingDimensionAnswerParameters.SourceWindowSet = ASource;
@@ -467,7 +467,7 @@ namespace WeltaRia
                         {
                             switch (oTargetDimension.QuestionType)
                             {
-                                case QuestionTypes.SINGLE_SELECT:
+                                case QuestionTypes.MultiChoiceNumeric:
                                     {
                                         bool bFoundMatch = false;
 
@@ -546,7 +546,7 @@ namespace WeltaRia
                                         }
                                     }
                                     break;
-                                case QuestionTypes.NUMERIC:
+                                case QuestionTypes.FreeNumeric:
                                     {
                                         // Numeric dimensions are copied as raw values, including
                                         // -1.
@@ -567,8 +567,8 @@ namespace WeltaRia
             // This gives SyncMullData the target's up-to-date mull lists.
             ATarget.FillWindowsWrap();
 
-            SyncMullData(ASource, ATarget, oWG, MullOrientations.HORIZONTAL);
-            SyncMullData(ASource, ATarget, oWG, MullOrientations.VERTICAL);
+            SyncMullData(ASource, ATarget, oWG, MullOrientations.Horizontal);
+            SyncMullData(ASource, ATarget, oWG, MullOrientations.Vertical);
 
             // Copying mull types, values and widths changes the layout, so the windows are filled
             // again before drawing.
@@ -718,9 +718,9 @@ namespace WeltaRia
                     {
                         switch (oWDim.QuestionType)
                         {
-                            case QuestionTypes.NUMERIC:
+                            case QuestionTypes.FreeNumeric:
                                 {
-                                    if (oWDim.MeasurementKind == MeasurementTypes.OVERALL_WIDTH || oWDim.MeasurementKind == MeasurementTypes.OVERALL_HEIGHT)
+                                    if (oWDim.MeasurementKind == MeasurementTypes.Width || oWDim.MeasurementKind == MeasurementTypes.Height)
                                     {
                                         if (AllSync)
                                         {
@@ -733,7 +733,7 @@ namespace WeltaRia
                                     }
                                 }
                                 break;
-                            case QuestionTypes.SINGLE_SELECT:
+                            case QuestionTypes.MultiChoiceNumeric:
                                 {
                                     bool bFoundMatch = false;
 
@@ -791,8 +791,8 @@ namespace WeltaRia
                                 {
                                     switch (oAWQ.QuestionType)
                                     {
-                                        case QuestionTypes.SINGLE_SELECT:
-                                        case QuestionTypes.MULTI_SELECT:
+                                        case QuestionTypes.MultiChoiceNumeric:
+                                        case QuestionTypes.MultiChoiceText:
                                             if (oAWQ.CurrentAnswer == null)
                                             {
                                                 break;
@@ -808,7 +808,7 @@ namespace WeltaRia
                                                 }
                                             }
                                             break;
-                                        case QuestionTypes.NUMERIC:
+                                        case QuestionTypes.FreeNumeric:
                                             // For numeric and text questions, the answer is
                                             // cleared so the copied raw float and string values
                                             // stand on their own.
@@ -817,7 +817,7 @@ namespace WeltaRia
                                             oWQ.CurrentStringValue = oAWQ.CurrentStringValue;
                                             oWQ.AnsweredBy = oAWQ.AnsweredBy;
                                             break;
-                                        case QuestionTypes.TEXT:
+                                        case QuestionTypes.FreeText:
                                             oWQ.CurrentAnswer = null;
                                             oWQ.CurrentFloatValue = oAWQ.CurrentFloatValue;
                                             oWQ.CurrentStringValue = oAWQ.CurrentStringValue;
@@ -871,7 +871,7 @@ namespace WeltaRia
                                     }
                                     switch (oWQ1.QuestionType)
                                     {
-                                        case QuestionTypes.SINGLE_SELECT:
+                                        case QuestionTypes.MultiChoiceNumeric:
                                             if (oAWQ1.CurrentAnswer == null)
                                             {
                                                 break;
@@ -885,7 +885,7 @@ namespace WeltaRia
                                                 }
                                             }
                                             break;
-                                        case QuestionTypes.MULTI_SELECT:
+                                        case QuestionTypes.MultiChoiceText:
                                             if (oAWQ1.CurrentAnswer == null)
                                             {
                                                 break;
@@ -899,10 +899,10 @@ namespace WeltaRia
                                                 }
                                             }
                                             break;
-                                        case QuestionTypes.NUMERIC:
+                                        case QuestionTypes.FreeNumeric:
                                             oWQ1.CurrentFloatValue = oAWQ1.CurrentFloatValue;
                                             break;
-                                        case QuestionTypes.TEXT:
+                                        case QuestionTypes.FreeText:
                                             oWQ1.CurrentStringValue = oAWQ1.CurrentStringValue;
                                             break;
                                     }
@@ -950,7 +950,7 @@ namespace WeltaRia
                                     }
                                     switch (oWQ2.QuestionType)
                                     {
-                                        case QuestionTypes.SINGLE_SELECT:
+                                        case QuestionTypes.MultiChoiceNumeric:
                                             if (oAWQ2.CurrentAnswer == null)
                                             {
                                                 break;
@@ -964,7 +964,7 @@ namespace WeltaRia
                                                 }
                                             }
                                             break;
-                                        case QuestionTypes.MULTI_SELECT:
+                                        case QuestionTypes.MultiChoiceText:
                                             if (oAWQ2.CurrentAnswer == null)
                                             {
                                                 break;
@@ -978,10 +978,10 @@ namespace WeltaRia
                                                 }
                                             }
                                             break;
-                                        case QuestionTypes.NUMERIC:
+                                        case QuestionTypes.FreeNumeric:
                                             AWTarget.Grillepattern.TrackQuestionChange(oWQ2, oAWQ2.CurrentFloatValue, ((AnsweredBy)oAWQ2.AnsweredBy));
                                             break;
-                                        case QuestionTypes.TEXT:
+                                        case QuestionTypes.FreeText:
                                             AWTarget.Grillepattern.TrackQuestionChange(oWQ2, oAWQ2.CurrentStringValue, ((AnsweredBy)oAWQ2.AnsweredBy));
                                             break;
                                     }
@@ -1052,7 +1052,7 @@ namespace WeltaRia
             }
 
             OverrideMappingQuestionParameters oOverrideMappingQuestionParameters = new OverrideMappingQuestionParameters();
-            oOverrideMappingQuestionParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WINDOW;
+            oOverrideMappingQuestionParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WindowQuestion;
             oOverrideMappingQuestionParameters.SynchronizationContext = Context;
             oOverrideMappingQuestionParameters.SourceQuestions = sourceQuestions;
             oOverrideMappingQuestionParameters.TargetQuestions = targetQuestions;
@@ -1085,7 +1085,7 @@ namespace WeltaRia
                                     {
                                         OverrideMappingQuestionAnswerParameters oOverrideMappingQuestionAnswerParameters = new OverrideMappingQuestionAnswerParameters();
                                         oOverrideMappingQuestionAnswerParameters.PerformSynchronization = true;
-                                        oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WINDOW;
+                                        oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WindowQuestion;
                                         oOverrideMappingQuestionAnswerParameters.SynchronizationContext = Context;
                                         oOverrideMappingQuestionAnswerParameters.SourceWindow = SourceWindow;
                                         oOverrideMappingQuestionAnswerParameters.TargetWindow = TargetWindow;
@@ -1099,8 +1099,8 @@ namespace WeltaRia
                                             // question's type.
                                             switch (oAWQ.QuestionType)
                                             {
-                                                case QuestionTypes.SINGLE_SELECT:
-                                                case QuestionTypes.MULTI_SELECT:
+                                                case QuestionTypes.MultiChoiceNumeric:
+                                                case QuestionTypes.MultiChoiceText:
                                                     if (oOverrideMappingQuestionAnswerParameters.Answer != null)
                                                     {
                                                         oWQ.CurrentAnswer = oOverrideMappingQuestionAnswerParameters.Answer;
@@ -1116,7 +1116,7 @@ namespace WeltaRia
                                                                 // series change. Otherwise a hidden match is passed
                                                                 // over and the next answer with the same name is
                                                                 // tried.
-                                                                if (oWQAnswer.Visible || Context == SynchronizationContext.SERIES_CHANGE)
+                                                                if (oWQAnswer.Visible || Context == SynchronizationContext.GlobalSeriesChange)
                                                                 {
                                                                     oWQ.CurrentAnswer = oWQAnswer;
                                                                     break;
@@ -1125,12 +1125,12 @@ namespace WeltaRia
                                                         }
                                                     }
                                                     break;
-                                                case QuestionTypes.NUMERIC:
+                                                case QuestionTypes.FreeNumeric:
                                                     oWQ.CurrentAnswer = null;
                                                     oWQ.CurrentFloatValue = oAWQ.CurrentFloatValue;
                                                     oWQ.CurrentStringValue = oAWQ.CurrentStringValue;
                                                     break;
-                                                case QuestionTypes.TEXT:
+                                                case QuestionTypes.FreeText:
                                                     oWQ.CurrentAnswer = null;
                                                     oWQ.CurrentFloatValue = oAWQ.CurrentFloatValue;
                                                     oWQ.CurrentStringValue = oAWQ.CurrentStringValue;
@@ -1153,7 +1153,7 @@ namespace WeltaRia
                                     if (oWQ.BackendName.ToLower() == oAWQ.BackendName.ToLower() && oWQ.SyncOnSeriesChange)
                                     {
                                         OverrideMappingQuestionAnswerParameters oOverrideMappingQuestionAnswerParameters = new OverrideMappingQuestionAnswerParameters();
-                                        oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WINDOW;
+                                        oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WindowQuestion;
                                         oOverrideMappingQuestionAnswerParameters.SynchronizationContext = Context;
                                         oOverrideMappingQuestionAnswerParameters.PerformSynchronization = true;
                                         oOverrideMappingQuestionAnswerParameters.SourceWindow = SourceWindow;
@@ -1167,8 +1167,8 @@ namespace WeltaRia
                                         }
                                         switch (oAWQ.QuestionType)
                                         {
-                                            case QuestionTypes.SINGLE_SELECT:
-                                            case QuestionTypes.MULTI_SELECT:
+                                            case QuestionTypes.MultiChoiceNumeric:
+                                            case QuestionTypes.MultiChoiceText:
                                                 if (oOverrideMappingQuestionAnswerParameters.Answer != null)
                                                 {
                                                     oWQ.CurrentAnswer = oOverrideMappingQuestionAnswerParameters.Answer;
@@ -1180,7 +1180,7 @@ namespace WeltaRia
                                                     {
                                                         if (oWQAnswer.BackendName == oAWQ.CurrentAnswer.BackendName)
                                                         {
-                                                            if (oWQAnswer.Visible || Context == SynchronizationContext.SERIES_CHANGE)
+                                                            if (oWQAnswer.Visible || Context == SynchronizationContext.GlobalSeriesChange)
                                                             {
                                                                 oWQ.CurrentAnswer = oWQAnswer;
                                                                 break;
@@ -1189,12 +1189,12 @@ namespace WeltaRia
                                                     }
                                                 }
                                                 break;
-                                            case QuestionTypes.NUMERIC:
+                                            case QuestionTypes.FreeNumeric:
                                                 oWQ.CurrentAnswer = null;
                                                 oWQ.CurrentFloatValue = oAWQ.CurrentFloatValue;
                                                 oWQ.CurrentStringValue = oAWQ.CurrentStringValue;
                                                 break;
-                                            case QuestionTypes.TEXT:
+                                            case QuestionTypes.FreeText:
                                                 oWQ.CurrentAnswer = null;
                                                 oWQ.CurrentFloatValue = oAWQ.CurrentFloatValue;
                                                 oWQ.CurrentStringValue = oAWQ.CurrentStringValue;
@@ -1255,7 +1255,7 @@ namespace WeltaRia
                         TargetWindow.GrilleEngine.ApplyGrilleAppToWindow(TargetWindow, TargetWindow.Grilleapp);
 
                         OverrideMappingQuestionParameters oOverrideMappingQuestionParameters1 = new OverrideMappingQuestionParameters();
-                        oOverrideMappingQuestionParameters1.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GRILLE_APPLICATION;
+                        oOverrideMappingQuestionParameters1.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GrilleTypeQuestion;
                         oOverrideMappingQuestionParameters1.SynchronizationContext = Context;
                         oOverrideMappingQuestionParameters1.SourceWindow = SourceWindow;
                         oOverrideMappingQuestionParameters1.TargetWindow = TargetWindow;
@@ -1263,7 +1263,7 @@ namespace WeltaRia
                         oOverrideMappingQuestionParameters1.TargetQuestions = TargetWindow.Grilleapp.Questions;
                         SourceWindow.ParentWindowset.ParentWindowGroup.LibraryObject.GetOverrideQuestionsMapping(oOverrideMappingQuestionParameters1);
 
-                        Dictionary<Question, List<Question>> questionMatches = oOverrideMappingQuestionParameters1.OverrideMappings;
+                        questionMatches = oOverrideMappingQuestionParameters1.OverrideMappings;
 
                         foreach (Question oAWQ in SourceWindow.Grilleapp.Questions)
                         {
@@ -1276,7 +1276,7 @@ namespace WeltaRia
                                     {
                                         OverrideMappingQuestionAnswerParameters oOverrideMappingQuestionAnswerParameters = new OverrideMappingQuestionAnswerParameters();
                                         oOverrideMappingQuestionAnswerParameters.PerformSynchronization = true;
-                                        oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GRILLE_APPLICATION;
+                                        oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GrilleTypeQuestion;
                                         oOverrideMappingQuestionAnswerParameters.SynchronizationContext = Context;
                                         oOverrideMappingQuestionAnswerParameters.SourceWindow = SourceWindow;
                                         oOverrideMappingQuestionAnswerParameters.TargetWindow = TargetWindow;
@@ -1296,7 +1296,7 @@ namespace WeltaRia
                                             {
                                                 switch (oWQ.QuestionType)
                                                 {
-                                                    case QuestionTypes.SINGLE_SELECT:
+                                                    case QuestionTypes.MultiChoiceNumeric:
                                                         if (oAWQ.CurrentAnswer != null)
                                                         {
                                                             foreach (Answer oAnswer in oWQ.Answers)
@@ -1309,7 +1309,7 @@ namespace WeltaRia
                                                             }
                                                         }
                                                         break;
-                                                    case QuestionTypes.MULTI_SELECT:
+                                                    case QuestionTypes.MultiChoiceText:
                                                         if (oAWQ.CurrentAnswer != null)
                                                         {
                                                             foreach (Answer oAnswer in oWQ.Answers)
@@ -1322,10 +1322,10 @@ namespace WeltaRia
                                                             }
                                                         }
                                                         break;
-                                                    case QuestionTypes.NUMERIC:
+                                                    case QuestionTypes.FreeNumeric:
                                                         oWQ.CurrentFloatValue = oAWQ.CurrentFloatValue;
                                                         break;
-                                                    case QuestionTypes.TEXT:
+                                                    case QuestionTypes.FreeText:
                                                         oWQ.CurrentStringValue = oAWQ.CurrentStringValue;
                                                         break;
                                                 }
@@ -1342,7 +1342,7 @@ namespace WeltaRia
                                     if (oWQ.BackendName == oAWQ.BackendName && oWQ.SyncOnSeriesChange)
                                     {
                                         OverrideMappingQuestionAnswerParameters oOverrideMappingQuestionAnswerParameters = new OverrideMappingQuestionAnswerParameters();
-                                        oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GRILLE_APPLICATION;
+                                        oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GrilleTypeQuestion;
                                         oOverrideMappingQuestionAnswerParameters.SynchronizationContext = Context;
                                         oOverrideMappingQuestionAnswerParameters.PerformSynchronization = true;
                                         oOverrideMappingQuestionAnswerParameters.SourceWindow = SourceWindow;
@@ -1363,7 +1363,7 @@ namespace WeltaRia
                                         {
                                             switch (oWQ.QuestionType)
                                             {
-                                                case QuestionTypes.SINGLE_SELECT:
+                                                case QuestionTypes.MultiChoiceNumeric:
                                                     if (oAWQ.CurrentAnswer == null)
                                                     {
                                                         break;
@@ -1377,7 +1377,7 @@ namespace WeltaRia
                                                         }
                                                     }
                                                     break;
-                                                case QuestionTypes.MULTI_SELECT:
+                                                case QuestionTypes.MultiChoiceText:
                                                     if (oAWQ.CurrentAnswer == null)
                                                     {
                                                         break;
@@ -1391,10 +1391,10 @@ namespace WeltaRia
                                                         }
                                                     }
                                                     break;
-                                                case QuestionTypes.NUMERIC:
+                                                case QuestionTypes.FreeNumeric:
                                                     oWQ.CurrentFloatValue = oAWQ.CurrentFloatValue;
                                                     break;
-                                                case QuestionTypes.TEXT:
+                                                case QuestionTypes.FreeText:
                                                     oWQ.CurrentStringValue = oAWQ.CurrentStringValue;
                                                     break;
                                             }
@@ -1432,7 +1432,7 @@ namespace WeltaRia
                     {
                         TargetWindow.GrilleEngine.ApplyGrillePatternToWindow(TargetWindow, TargetWindow.Grillepattern);
                         OverrideMappingQuestionParameters oOverrideMappingQuestionParameters1 = new OverrideMappingQuestionParameters();
-                        oOverrideMappingQuestionParameters1.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GRILLE_PATTERN;
+                        oOverrideMappingQuestionParameters1.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GrillePatternQuestion;
                         oOverrideMappingQuestionParameters1.SynchronizationContext = Context;
                         oOverrideMappingQuestionParameters1.SourceWindow = SourceWindow;
                         oOverrideMappingQuestionParameters1.TargetWindow = TargetWindow;
@@ -1440,7 +1440,7 @@ namespace WeltaRia
                         oOverrideMappingQuestionParameters1.TargetQuestions = TargetWindow.Grillepattern.Questions;
                         SourceWindow.ParentWindowset.ParentWindowGroup.LibraryObject.GetOverrideQuestionsMapping(oOverrideMappingQuestionParameters1);
 
-                        Dictionary<Question, List<Question>> questionMatches = oOverrideMappingQuestionParameters1.OverrideMappings;
+                        questionMatches = oOverrideMappingQuestionParameters1.OverrideMappings;
                         foreach (Question oAWQ in SourceWindow.Grillepattern.Questions)
                         {
                             if (questionMatches.ContainsKey(oAWQ))
@@ -1452,7 +1452,7 @@ namespace WeltaRia
                                     {
                                         OverrideMappingQuestionAnswerParameters oOverrideMappingQuestionAnswerParameters = new OverrideMappingQuestionAnswerParameters();
                                         oOverrideMappingQuestionAnswerParameters.PerformSynchronization = true;
-                                        oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GRILLE_PATTERN;
+                                        oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GrillePatternQuestion;
                                         oOverrideMappingQuestionAnswerParameters.SynchronizationContext = Context;
                                         oOverrideMappingQuestionAnswerParameters.SourceWindow = SourceWindow;
                                         oOverrideMappingQuestionAnswerParameters.TargetWindow = TargetWindow;
@@ -1472,7 +1472,7 @@ namespace WeltaRia
                                             {
                                                 switch (oWQ.QuestionType)
                                                 {
-                                                    case QuestionTypes.SINGLE_SELECT:
+                                                    case QuestionTypes.MultiChoiceNumeric:
                                                         if (oAWQ.CurrentAnswer == null)
                                                         {
                                                             break;
@@ -1486,7 +1486,7 @@ namespace WeltaRia
                                                             }
                                                         }
                                                         break;
-                                                    case QuestionTypes.MULTI_SELECT:
+                                                    case QuestionTypes.MultiChoiceText:
                                                         if (oAWQ.CurrentAnswer == null)
                                                         {
                                                             break;
@@ -1500,10 +1500,10 @@ namespace WeltaRia
                                                             }
                                                         }
                                                         break;
-                                                    case QuestionTypes.NUMERIC:
+                                                    case QuestionTypes.FreeNumeric:
                                                         TargetWindow.Grillepattern.TrackQuestionChange(oWQ, oAWQ.CurrentFloatValue, ((AnsweredBy)oAWQ.AnsweredBy));
                                                         break;
-                                                    case QuestionTypes.TEXT:
+                                                    case QuestionTypes.FreeText:
                                                         TargetWindow.Grillepattern.TrackQuestionChange(oWQ, oAWQ.CurrentStringValue, ((AnsweredBy)oAWQ.AnsweredBy));
                                                         break;
                                                 }
@@ -1520,7 +1520,7 @@ namespace WeltaRia
                                     {
                                         OverrideMappingQuestionAnswerParameters oOverrideMappingQuestionAnswerParameters = new OverrideMappingQuestionAnswerParameters();
                                         oOverrideMappingQuestionAnswerParameters.PerformSynchronization = true;
-                                        oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GRILLE_PATTERN;
+                                        oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GrillePatternQuestion;
                                         oOverrideMappingQuestionAnswerParameters.SynchronizationContext = Context;
                                         oOverrideMappingQuestionAnswerParameters.SourceWindow = SourceWindow;
                                         oOverrideMappingQuestionAnswerParameters.TargetWindow = TargetWindow;
@@ -1539,7 +1539,7 @@ namespace WeltaRia
                                         {
                                             switch (oWQ.QuestionType)
                                             {
-                                                case QuestionTypes.SINGLE_SELECT:
+                                                case QuestionTypes.MultiChoiceNumeric:
                                                     if (oAWQ.CurrentAnswer == null)
                                                     {
                                                         break;
@@ -1553,7 +1553,7 @@ namespace WeltaRia
                                                         }
                                                     }
                                                     break;
-                                                case QuestionTypes.MULTI_SELECT:
+                                                case QuestionTypes.MultiChoiceText:
                                                     if (oAWQ.CurrentAnswer == null)
                                                     {
                                                         break;
@@ -1567,10 +1567,10 @@ namespace WeltaRia
                                                         }
                                                     }
                                                     break;
-                                                case QuestionTypes.NUMERIC:
+                                                case QuestionTypes.FreeNumeric:
                                                     TargetWindow.Grillepattern.TrackQuestionChange(oWQ, oAWQ.CurrentFloatValue, ((AnsweredBy)oAWQ.AnsweredBy));
                                                     break;
-                                                case QuestionTypes.TEXT:
+                                                case QuestionTypes.FreeText:
                                                     TargetWindow.Grillepattern.TrackQuestionChange(oWQ, oAWQ.CurrentStringValue, ((AnsweredBy)oAWQ.AnsweredBy));
                                                     break;
                                             }
@@ -1602,7 +1602,7 @@ namespace WeltaRia
                     {
                         Glass oWGs = TargetWindow.glass[iGlassCounter];
                         OverrideMappingQuestionParameters oOverrideMappingQuestionParameters1 = new OverrideMappingQuestionParameters();
-                        oOverrideMappingQuestionParameters1.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GLASS;
+                        oOverrideMappingQuestionParameters1.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GlassQuestion;
                         oOverrideMappingQuestionParameters1.SynchronizationContext = Context;
                         oOverrideMappingQuestionParameters1.SourceWindow = SourceWindow;
                         oOverrideMappingQuestionParameters1.TargetWindow = TargetWindow;
@@ -1610,7 +1610,7 @@ namespace WeltaRia
                         oOverrideMappingQuestionParameters1.TargetQuestions = oWGs.Questions;
                         SourceWindow.ParentWindowset.ParentWindowGroup.LibraryObject.GetOverrideQuestionsMapping(oOverrideMappingQuestionParameters1);
 
-                        Dictionary<Question, List<Question>> questionMatches = oOverrideMappingQuestionParameters1.OverrideMappings;
+                        questionMatches = oOverrideMappingQuestionParameters1.OverrideMappings;
 
                         foreach (Question oAWQ in AWGs.Questions)
                         {
@@ -1623,7 +1623,7 @@ namespace WeltaRia
                                     {
                                         OverrideMappingQuestionAnswerParameters oOverrideMappingQuestionAnswerParameters = new OverrideMappingQuestionAnswerParameters();
                                         oOverrideMappingQuestionAnswerParameters.PerformSynchronization = true;
-                                        oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GLASS;
+                                        oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GlassQuestion;
                                         oOverrideMappingQuestionAnswerParameters.SynchronizationContext = Context;
                                         oOverrideMappingQuestionAnswerParameters.SourceWindow = SourceWindow;
                                         oOverrideMappingQuestionAnswerParameters.TargetWindow = TargetWindow;
@@ -1641,8 +1641,8 @@ namespace WeltaRia
                                             {
                                                 switch (oAWQ.QuestionType)
                                                 {
-                                                    case QuestionTypes.SINGLE_SELECT:
-                                                    case QuestionTypes.MULTI_SELECT:
+                                                    case QuestionTypes.MultiChoiceNumeric:
+                                                    case QuestionTypes.MultiChoiceText:
                                                         if (oAWQ.CurrentAnswer != null)
                                                         {
                                                             foreach (Answer oWQAnswer in oWQ.Answers)
@@ -1658,12 +1658,12 @@ namespace WeltaRia
                                                             }
                                                         }
                                                         break;
-                                                    case QuestionTypes.NUMERIC:
+                                                    case QuestionTypes.FreeNumeric:
                                                         oWQ.CurrentAnswer = null;
                                                         oWQ.CurrentFloatValue = oAWQ.CurrentFloatValue;
                                                         oWQ.CurrentStringValue = oAWQ.CurrentStringValue;
                                                         break;
-                                                    case QuestionTypes.TEXT:
+                                                    case QuestionTypes.FreeText:
                                                         oWQ.CurrentAnswer = null;
                                                         oWQ.CurrentFloatValue = oAWQ.CurrentFloatValue;
                                                         oWQ.CurrentStringValue = oAWQ.CurrentStringValue;
@@ -1682,7 +1682,7 @@ namespace WeltaRia
                                     if (oWQ.BackendName.ToLower() == oAWQ.BackendName.ToLower() && oWQ.SyncOnSeriesChange)
                                     {
                                         OverrideMappingQuestionAnswerParameters oOverrideMappingQuestionAnswerParameters = new OverrideMappingQuestionAnswerParameters();
-                                        oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GLASS;
+                                        oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.GlassQuestion;
                                         oOverrideMappingQuestionAnswerParameters.SynchronizationContext = Context;
                                         oOverrideMappingQuestionAnswerParameters.PerformSynchronization = true;
                                         oOverrideMappingQuestionAnswerParameters.SourceWindow = SourceWindow;
@@ -1703,8 +1703,8 @@ namespace WeltaRia
                                         {
                                             switch (oAWQ.QuestionType)
                                             {
-                                                case QuestionTypes.SINGLE_SELECT:
-                                                case QuestionTypes.MULTI_SELECT:
+                                                case QuestionTypes.MultiChoiceNumeric:
+                                                case QuestionTypes.MultiChoiceText:
                                                     if (oAWQ.CurrentAnswer == null)
                                                     {
                                                         break;
@@ -1718,12 +1718,12 @@ namespace WeltaRia
                                                         }
                                                     }
                                                     break;
-                                                case QuestionTypes.NUMERIC:
+                                                case QuestionTypes.FreeNumeric:
                                                     oWQ.CurrentAnswer = null;
                                                     oWQ.CurrentFloatValue = oAWQ.CurrentFloatValue;
                                                     oWQ.CurrentStringValue = oAWQ.CurrentStringValue;
                                                     break;
-                                                case QuestionTypes.TEXT:
+                                                case QuestionTypes.FreeText:
                                                     oWQ.CurrentAnswer = null;
                                                     oWQ.CurrentFloatValue = oAWQ.CurrentFloatValue;
                                                     oWQ.CurrentStringValue = oAWQ.CurrentStringValue;
@@ -1770,7 +1770,7 @@ namespace WeltaRia
                     aw = AWindowSetSource.Windows[AWindowSetSource.Windows.Count - 1];
                 }
 
-                if (AWindowSetTarget.Facing != FacingTypes.DO_NOT_CHANGE && AWindowSetSource.Facing != FacingTypes.DO_NOT_CHANGE)
+                if (AWindowSetTarget.Facing != FacingTypes.DoNotChange && AWindowSetSource.Facing != FacingTypes.DoNotChange)
                 {
                     AWTarget.Facing = aw.Facing;
                 }
@@ -1780,7 +1780,7 @@ namespace WeltaRia
                 bool bSameType = !(AWTarget.WindowType != aw.WindowType);
                 foreach (Dimension oDimTarget in AWTarget.Dimensions)
                 {
-                    if (bSameType || oDimTarget.MeasurementKind == MeasurementTypes.OVERALL_WIDTH || oDimTarget.MeasurementKind == MeasurementTypes.WIDTH)
+                    if (bSameType || oDimTarget.MeasurementKind == MeasurementTypes.Width || oDimTarget.MeasurementKind == MeasurementTypes.Width)
                     {
                         // The target and source dimensions must both be visible, and they are
                         // matched by backend name.
@@ -1791,16 +1791,16 @@ namespace WeltaRia
                             {
                                 switch (oDimTarget.QuestionType)
                                 {
-                                    case QuestionTypes.NUMERIC:
+                                    case QuestionTypes.FreeNumeric:
                                         {
                                             // Overall sizes also resize the window within the set.
                                             // Width is spread left or right depending on the
                                             // window's position.
-                                            if (oDimTarget.MeasurementKind == MeasurementTypes.OVERALL_WIDTH || oDimTarget.MeasurementKind == MeasurementTypes.OVERALL_HEIGHT)
+                                            if (oDimTarget.MeasurementKind == MeasurementTypes.Width || oDimTarget.MeasurementKind == MeasurementTypes.Height)
                                             {
                                                 AWTarget.TrackDimensionChange(oDimTarget, oDimSource.Value, oDimSource.AnsweredBy);
 
-                                                if (oDimTarget.MeasurementKind == MeasurementTypes.OVERALL_WIDTH)
+                                                if (oDimTarget.MeasurementKind == MeasurementTypes.Width)
                                                 {
                                                     // Windows in the first half, by position, are
                                                     // treated as the left side when the width is spread.
@@ -1829,7 +1829,7 @@ namespace WeltaRia
                                             }
                                         }
                                         break;
-                                    case QuestionTypes.SINGLE_SELECT:
+                                    case QuestionTypes.MultiChoiceNumeric:
                                         {
                                             bool bFoundMatch = false;
 
@@ -1873,7 +1873,7 @@ namespace WeltaRia
                                                 // because their names are size calls. Other
                                                 // single-select dimensions fall back to the backend
                                                 // name.
-                                                if (oDimSource.CurrentAnswer != null && oDimSource.MeasurementKind != MeasurementTypes.WIDTH && oDimSource.MeasurementKind != MeasurementTypes.HEIGHT)
+                                                if (oDimSource.CurrentAnswer != null && oDimSource.MeasurementKind != MeasurementTypes.Width && oDimSource.MeasurementKind != MeasurementTypes.Height)
                                                 {
                                                     //match on answers, not on value
                                                     foreach (Answer oDimAnswer in oDimTarget.Answers)
@@ -1895,8 +1895,8 @@ namespace WeltaRia
                                                 {   //apply custom answer
                                                     foreach (Answer oDimAnswer in oDimTarget.Answers)
                                                     {
-                                                        if (oDimTarget.MeasurementKind == MeasurementTypes.WIDTH && oDimAnswer.BackendName.ToLower() == CustomDimensionNameWidth.ToLower() ||
-                                                            oDimTarget.MeasurementKind == MeasurementTypes.HEIGHT && oDimAnswer.BackendName.ToLower() == CustomDimensionNameHeight.ToLower())
+                                                        if (oDimTarget.MeasurementKind == MeasurementTypes.Width && oDimAnswer.BackendName.ToLower() == CustomDimensionNameWidth.ToLower() ||
+                                                            oDimTarget.MeasurementKind == MeasurementTypes.Height && oDimAnswer.BackendName.ToLower() == CustomDimensionNameHeight.ToLower())
                                                         {   //for width/heights, only match on custom dims, don't match on 1st answer
                                                             bFoundMatch = true;
                                                             AWTarget.TrackDimensionChange(oDimTarget, oDimAnswer, oDimSource.AnsweredBy);
@@ -1941,12 +1941,12 @@ namespace WeltaRia
             // changes GrowSize overall.
             AWindowSetTarget.GrowSize = true; //turn on grow size so set method is not short circuited
 
-            if (CanSyncCallWidth && SyncCalloutDimensions(AWindowSetSource, AWindowSetTarget, MeasurementTypes.WIDTH, CustomDimensionNameWidth))
+            if (CanSyncCallWidth && SyncCalloutDimensions(AWindowSetSource, AWindowSetTarget, MeasurementTypes.Width, CustomDimensionNameWidth))
             {
                 AWindowSetTarget.FillWindowsWrap();
             }
 
-            if (CanSyncCallHeight && SyncCalloutDimensions(AWindowSetSource, AWindowSetTarget, MeasurementTypes.HEIGHT, CustomDimensionNameHeight))
+            if (CanSyncCallHeight && SyncCalloutDimensions(AWindowSetSource, AWindowSetTarget, MeasurementTypes.Height, CustomDimensionNameHeight))
             {
                 AWindowSetTarget.FillWindowsWrap();
             }
@@ -1969,14 +1969,14 @@ namespace WeltaRia
                 AWindow aw = AWindowSetSource.Windows[iWindowCounter];
                 // Height calls are skipped for windows whose type differs from the source. Width
                 // calls are still applied.
-                if (CallType == MeasurementTypes.HEIGHT && AWTarget.WindowType != aw.WindowType)
+                if (CallType == MeasurementTypes.Height && AWTarget.WindowType != aw.WindowType)
                 {
                     continue;
                 }
                 bool bApplied = false;
                 foreach (Dimension oDimTarget in AWTarget.Dimensions)
                 {
-                    if (oDimTarget.Visible && oDimTarget.QuestionType == QuestionTypes.SINGLE_SELECT && oDimTarget.MeasurementKind == CallType)
+                    if (oDimTarget.Visible && oDimTarget.QuestionType == QuestionTypes.MultiChoiceNumeric && oDimTarget.MeasurementKind == CallType)
                     {
                         Dimension oDimSource = aw.Dimensions[oDimTarget.BackendName];
                         // A hidden source dimension is still used when the source set has no Look.
@@ -1996,11 +1996,11 @@ namespace WeltaRia
                                 // A width call also sets the first overall width dimension to the
                                 // call's float value, so the window actually takes the called
                                 // size.
-                                if (CallType == MeasurementTypes.WIDTH)
+                                if (CallType == MeasurementTypes.Width)
                                 {
                                     foreach (Dimension oDimension in AWTarget.Dimensions)
                                     {
-                                        if (oDimension.MeasurementKind == MeasurementTypes.OVERALL_WIDTH)
+                                        if (oDimension.MeasurementKind == MeasurementTypes.Width)
                                         {
                                             AWTarget.TrackDimensionChange(oDimension, oDimTargetAnswer.FloatValue, oDimTarget.AnsweredBy);
                                             break;
@@ -2027,14 +2027,14 @@ namespace WeltaRia
 
             //for unit definitions (spec width), agg spec only has callout increment in 1st window set and overall won't match with "1" thru "5" agg specs
             //exception: if this is the 2nd window set and the first one is the same size, sync the overall width as well
-            if (!applied && CallType == MeasurementTypes.WIDTH)
+            if (!applied && CallType == MeasurementTypes.Width)
             {
                 int index = AWindowSetTarget.ParentWindowGroup.WindowSets.IndexOf(AWindowSetTarget);
                 if ((index > 0 || AWindowSetSource.ParentWindowGroup.WindowSets.Count < index + 1) && AWindowSetSource.ParentWindowGroup.WindowSets[index].Width == AWindowSetSource.ParentWindowGroup.WindowSets[index - 1].Width
                     && AWindowSetTarget.Windows.Count == 1)
                 {
                     //now we need to update a construction dim and set the ws width
-                    AWindowSetTarget.SetWindowWidth(AWindowSetTarget.Windows[0].ID, AWindowSetTarget.ParentWindowGroup.WindowSets[index - 1].Width, false, false, false, AnsweredBy.WIZARD);
+                    AWindowSetTarget.SetWindowWidth(AWindowSetTarget.Windows[0].ID, AWindowSetTarget.ParentWindowGroup.WindowSets[index - 1].Width, false, false, false, AnsweredBy.User);
                     applied = true;
                 }
             }
@@ -2067,7 +2067,7 @@ namespace WeltaRia
                     }
 
                     OverrideMappingQuestionParameters oOverrideMappingQuestionParameters = new OverrideMappingQuestionParameters();
-                    oOverrideMappingQuestionParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WRAPPING;
+                    oOverrideMappingQuestionParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WrappingQuestion;
                     oOverrideMappingQuestionParameters.SynchronizationContext = context;
                     oOverrideMappingQuestionParameters.SourceWindowSet = sourceWindowSet;
                     oOverrideMappingQuestionParameters.TargetWindowSet = targetWindowSet;
@@ -2107,7 +2107,7 @@ namespace WeltaRia
                                         {
                                             OverrideMappingQuestionAnswerParameters oOverrideMappingQuestionAnswerParameters = new OverrideMappingQuestionAnswerParameters();
                                             oOverrideMappingQuestionAnswerParameters.PerformSynchronization = true;
-                                            oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WINDOW;
+                                            oOverrideMappingQuestionAnswerParameters.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WindowQuestion;
                                             oOverrideMappingQuestionAnswerParameters.SynchronizationContext = context;
                                             oOverrideMappingQuestionAnswerParameters.SourceWindowSet = sourceWindowSet;
                                             oOverrideMappingQuestionAnswerParameters.TargetWindowSet = targetWindowSet;
@@ -2120,14 +2120,14 @@ namespace WeltaRia
                                             {
                                                 switch (sourceWrappingDLLQuestion.QuestionType)
                                                 {
-                                                    case QuestionTypes.NUMERIC:
+                                                    case QuestionTypes.FreeNumeric:
                                                         targetWrappingDLLQuestion.CurrentFloatValue = sourceWrappingDLLQuestion.CurrentFloatValue;
                                                         break;
-                                                    case QuestionTypes.TEXT:
+                                                    case QuestionTypes.FreeText:
                                                         targetWrappingDLLQuestion.CurrentStringValue = sourceWrappingDLLQuestion.CurrentStringValue;
                                                         break;
-                                                    case QuestionTypes.SINGLE_SELECT:
-                                                    case QuestionTypes.MULTI_SELECT:
+                                                    case QuestionTypes.MultiChoiceNumeric:
+                                                    case QuestionTypes.MultiChoiceText:
                                                         if (oOverrideMappingQuestionAnswerParameters.Answer != null)
                                                         {
                                                             targetWrappingDLLQuestion.CurrentAnswer = oOverrideMappingQuestionAnswerParameters.Answer;
@@ -2159,14 +2159,14 @@ namespace WeltaRia
                                     {
                                         switch (targetWrappingDLLQuestion.QuestionType)
                                         {
-                                            case QuestionTypes.NUMERIC:
+                                            case QuestionTypes.FreeNumeric:
                                                 targetWrappingDLLQuestion.CurrentFloatValue = sourceWrappingDLLQuestion.CurrentFloatValue;
                                                 break;
-                                            case QuestionTypes.TEXT:
+                                            case QuestionTypes.FreeText:
                                                 targetWrappingDLLQuestion.CurrentStringValue = sourceWrappingDLLQuestion.CurrentStringValue;
                                                 break;
-                                            case QuestionTypes.SINGLE_SELECT:
-                                            case QuestionTypes.MULTI_SELECT:
+                                            case QuestionTypes.MultiChoiceNumeric:
+                                            case QuestionTypes.MultiChoiceText:
                                                 if (sourceWrappingDLLQuestion.CurrentAnswer != null)
                                                 {
                                                     Answer matchingAnswer = targetWrappingDLLQuestion.Answers[sourceWrappingDLLQuestion.CurrentAnswer.BackendName];

@@ -93,7 +93,7 @@ namespace WeltaRia
             OverrideMappingDimensionParameters oOMDP = new OverrideMappingDimensionParameters();
             // The dimension-level parameters are built once for the whole sync. Each matching pair
             // gets its own answer-level parameters below.
-            oOMDP.QuestionOrDimensionLevel = QuestionOrDimensionLevel.Dimension;
+            oOMDP.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WindowDimension;
             oOMDP.SourceWindowGroup = oldWindowgroup;
             oOMDP.TargetWindowGroup = newWindowgroup;
             oOMDP.SourceDimensions = oldWindowgroup.Dimensions;
@@ -118,7 +118,7 @@ namespace WeltaRia
                     if ((targetDimension.BackendName == sourceDimension.BackendName) || isMapped) //If the dimensions names match, pass the value.
                     {
                         OverrideMappingDimensionAnswerParameters oOMDAP = new OverrideMappingDimensionAnswerParameters();
-                        oOMDAP.QuestionOrDimensionLevel = QuestionOrDimensionLevel.Dimension;
+                        oOMDAP.QuestionOrDimensionLevel = QuestionOrDimensionLevel.WindowDimension;
                         // PerformSynchronization starts true. The source library may set it false
                         // to skip this pair, or supply an Answer to use instead.
                         oOMDAP.PerformSynchronization = true;
@@ -137,7 +137,7 @@ namespace WeltaRia
                                 // Answer order: the library override, then an answer with the same
                                 // float value, then the target's current answer, then its first
                                 // answer. If the target has no answers, nothing is tracked.
-                                case QuestionTypes.Answered:
+                                case QuestionTypes.MultiChoiceNumeric:
                                     {
                                         bool hasSetNewAnswer = false;
                                         if (oOMDAP.Answer != null)
@@ -199,7 +199,7 @@ namespace WeltaRia
                                     }
                                 // Numeric dimensions take the raw source value. Question types not
                                 // listed here are not synced.
-                                case QuestionTypes.Numeric:
+                                case QuestionTypes.FreeNumeric:
                                     {
                                         newWindowgroup.TrackDimensionChange(targetDimension, sourceDimension.Value, sourceDimension.AnsweredBy);
                                         break;

@@ -2,16 +2,7 @@ using System.Xml.Serialization;
 using System.ComponentModel;
 using System.Drawing.Design;
 
-using ZALDETIA.Components;
-using ZALDETIA.UISecurityClassLibrary;
-using ZALDETIA.DataAccess;
-using ZALDETIA.User.ClassLibrary;
-using ZALDETIA.DataAccessInterface;
-using ZALDETIA.User.Admin;
-using ZALDETIA.WindowClassLibrary;
-using ZALDETIA.WindowClassLibrary.Collections;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.InventoryClassLibrary;
 
 namespace WeltaRia
 {
@@ -42,7 +33,7 @@ namespace WeltaRia
 		{
 			// Set before the dimensions so the window is tagged as a trapezoid from the start of
 			// construction.
-			this.WindowType = WindowTypes.trapezoid;
+			this.WindowType = WindowTypes.Trapezoid;
 
 			DimensionList l_dimensions = new DimensionList(); // dimension instance
 			Dimension l_dimension;
@@ -60,7 +51,7 @@ namespace WeltaRia
 			l_dimension = new Dimension();
 			l_dimension.Visible = false;
 			l_dimension.DisplayName = "FRAME TALL SIDE";
-			l_dimension.MeasurementKind = MeasurementTypes.height;
+			l_dimension.MeasurementKind = MeasurementTypes.Height;
 
 			//Short side Dimension
 			l_dimension = new Dimension();

@@ -467,7 +467,7 @@ namespace WeltaRia
 		public sealed override string LookupAttrDim(string Code, string Group, float Width, float Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode, string bizSegment)
 		{
 			// The bizSegment overloads without roundFirst pass RoundFirst.No explicitly.
-			return this.odataaccess.LookupDimAttr(Code, Group, Width, Height, ref ReturnCode, WeltaRia.Data.RoundFirst.No, bizSegment);
+			return this.odataaccess.LookupDimAttr(Code, Group, Width, Height, ref ReturnCode, WeltaRia.Data.RoundFirst.None, bizSegment);
 		}
 
 		public sealed override string LookupAttrDim(int Code, int Group, float Width, float Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode)
@@ -477,7 +477,7 @@ namespace WeltaRia
 
 		public sealed override string LookupAttrDim(int Code, int Group, float Width, float Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode, string bizSegment)
 		{
-			return this.odataaccess.LookupDimAttr(Code.ToString(), Group.ToString(), Width, Height, ref ReturnCode, WeltaRia.Data.RoundFirst.No, bizSegment);
+			return this.odataaccess.LookupDimAttr(Code.ToString(), Group.ToString(), Width, Height, ref ReturnCode, WeltaRia.Data.RoundFirst.None, bizSegment);
 		}
 
 		public sealed override float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode)
@@ -644,7 +644,7 @@ namespace WeltaRia
 
 		public sealed override string LookupAttrDim(string Code, string Group, string Width, string Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode, string bizSegment)
 		{
-			return this.odataaccess.LookupDimAttr(Code, Group, Width, Height, ref ReturnCode, WeltaRia.Data.RoundFirst.No, bizSegment);
+			return this.odataaccess.LookupDimAttr(Code, Group, Width, Height, ref ReturnCode, WeltaRia.Data.RoundFirst.None, bizSegment);
 		}
 
 		public sealed override string LookupAttrDim(int Code, int Group, string Width, string Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode)
@@ -654,7 +654,7 @@ namespace WeltaRia
 
 		public sealed override string LookupAttrDim(int Code, int Group, string Width, string Height, ref WeltaRia.Data.PricingReturnCodes ReturnCode, string bizSegment)
 		{
-			return this.odataaccess.LookupDimAttr(Code.ToString(), Group.ToString(), Width, Height, ref ReturnCode, WeltaRia.Data.RoundFirst.No, bizSegment);
+			return this.odataaccess.LookupDimAttr(Code.ToString(), Group.ToString(), Width, Height, ref ReturnCode, WeltaRia.Data.RoundFirst.None, bizSegment);
 		}
 
 		public sealed override int WSID
@@ -1077,7 +1077,7 @@ namespace WeltaRia
 			i = 0;
 			WeltaRia.MullTypes type;
 			// MF is the type used when MullID is not in vmulls. A mirrored mull then gets MF.
-			type = MullTypes.MF;
+			type = MullTypes.FieldMull;
 			foreach (Mull m in vmulls)
 			{
 			    if (m.MullID == MullID)
@@ -1089,13 +1089,13 @@ namespace WeltaRia
 			        m.Value = Value;
 			        m.Width = Value;
 			        m.CurrentAnswer = null;
-					m.MullValueAnsweredBy = AnsweredBy.Nobody;
+					m.MullValueAnsweredBy = AnsweredBy.None;
 					// A directly typed width marks the mull as custom and clears any answer-driven
 					// value. The answer overload below does the reverse.
 					m.IsCustom = true;
 					m.SelectedMullOption = SelectedMullOption;
-					m.MullOptionAnsweredBy = AnsweredBy.Nobody;
-					m.AnsweredBy = AnsweredBy.Nobody;
+					m.MullOptionAnsweredBy = AnsweredBy.None;
+					m.AnsweredBy = AnsweredBy.None;
 			        if (this.libraryobject != null)
 			        {
 			            this.libraryobject.BeforeChangeMullWidth(mOriginal, m, this.oParentWindowGroup, this);
@@ -1130,13 +1130,13 @@ namespace WeltaRia
 			        m2.Width = Value;
 			        m2.IsCustom = true;
 					m2.SelectedMullOption = SelectedMullOption;
-					m2.MullOptionAnsweredBy = AnsweredBy.Nobody;
+					m2.MullOptionAnsweredBy = AnsweredBy.None;
 					m2.CurrentAnswer = null;
-					m2.MullValueAnsweredBy = AnsweredBy.Nobody;
+					m2.MullValueAnsweredBy = AnsweredBy.None;
 					// The mirror's answered-by flags are reset so that the values copied here are
 					// not treated as answered elsewhere.
-					m2.MullMirrorAnsweredBy = AnsweredBy.Nobody;
-					m2.AnsweredBy = AnsweredBy.Nobody;
+					m2.MullMirrorAnsweredBy = AnsweredBy.None;
+					m2.AnsweredBy = AnsweredBy.None;
 			        if (this.libraryobject != null)
 			        {
 			            this.libraryobject.BeforeChangeMullWidth(origMullM2, m2, this.oParentWindowGroup, this);
@@ -1174,11 +1174,11 @@ namespace WeltaRia
 					WeltaRia.Mull mOriginal;
 					mOriginal = (WeltaRia.Mull)m.Clone();
 					m.CurrentAnswer = answer;
-					m.MullValueAnsweredBy = AnsweredBy.Nobody;
+					m.MullValueAnsweredBy = AnsweredBy.None;
 					m.IsCustom = false;
 					m.SelectedMullOption = SelectedMullOption;
-					m.MullOptionAnsweredBy = AnsweredBy.Nobody;
-					m.AnsweredBy = AnsweredBy.Nobody;
+					m.MullOptionAnsweredBy = AnsweredBy.None;
+					m.AnsweredBy = AnsweredBy.None;
 					if (libraryobject != null)
 					{
 						libraryobject.BeforeChangeMullWidth(mOriginal, m, oParentWindowGroup, this);
@@ -1205,13 +1205,13 @@ namespace WeltaRia
 						origMullM2 = (WeltaRia.Mull)m2.Clone();
 					}
 					m2.CurrentAnswer = answer;
-					m2.MullValueAnsweredBy = AnsweredBy.Nobody;
-					m2.MullMirrorAnsweredBy = AnsweredBy.Nobody;
+					m2.MullValueAnsweredBy = AnsweredBy.None;
+					m2.MullMirrorAnsweredBy = AnsweredBy.None;
 					m2.IsCustom = false;
 					m2.SelectedMullOption = SelectedMullOption;
-					m2.MullOptionAnsweredBy = AnsweredBy.Nobody;
-					m2.AnsweredBy = AnsweredBy.Nobody;
-					m2.MullMirrorAnsweredBy = AnsweredBy.Nobody;
+					m2.MullOptionAnsweredBy = AnsweredBy.None;
+					m2.AnsweredBy = AnsweredBy.None;
+					m2.MullMirrorAnsweredBy = AnsweredBy.None;
 					if (libraryobject != null)
 					{
 						libraryobject.BeforeChangeMullWidth(origMullM2, m2, oParentWindowGroup, this);

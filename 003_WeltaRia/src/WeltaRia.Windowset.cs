@@ -113,7 +113,7 @@ namespace WeltaRia
                     {
                         foreach (Dimension d in w.Dimensions)
                         {
-                            if (d.MeasurementKind == MeasurementTypes.WindowWidth)
+                            if (d.MeasurementKind == MeasurementTypes.Width)
                             {
                                 if (ValueIsAnswer)
                                 {
@@ -158,7 +158,7 @@ namespace WeltaRia
                         {
                             foreach (Dimension d in flipWindow.Dimensions)
                             {
-                                if (d.MeasurementKind == MeasurementTypes.WindowWidth)
+                                if (d.MeasurementKind == MeasurementTypes.Width)
                                 {
                                     foreach (Answer a in d.Answers)
                                     {
@@ -712,9 +712,9 @@ namespace WeltaRia
 
              //Default a few items.
              oMull.WSID = -1; //-1 null since it is a custom mull.
-             oMull.MullType = MullTypes.CustomWidth;
+             oMull.MullType = MullTypes.Custom;
              oMull.MullTypeAnsweredBy = AnsweredBy.User;
-             oMull.QuestionType = MullQuestionTypes.CustomWidth;
+             oMull.QuestionType = MullQuestionTypes.FreeNumeric;
              oMull.MinValue = 0;
              // A custom mull width is limited to a range from 0 to 25.
              oMull.MaxValue = 25;
@@ -1057,7 +1057,7 @@ namespace WeltaRia
                 if (this.m_sWidthDimensionName != null)
                 {
                     Dimension widthDim = this.dimensions[this.m_sWidthDimensionName];
-                    if (widthDim.MeasurementKind == MeasurementTypes.WindowWidth)
+                    if (widthDim.MeasurementKind == MeasurementTypes.Width)
                     {
                         if (widthDim.CurrentAnswer != null)
                         {
@@ -1074,7 +1074,7 @@ namespace WeltaRia
 
                         foreach (Dimension d in this.dimensions)
                         {
-                            if (d.MeasurementKind == MeasurementTypes.WindowWidth)
+                            if (d.MeasurementKind == MeasurementTypes.Width)
                             {
                                 this.m_sWidthDimensionName = d.BackendName;
 
@@ -1095,7 +1095,7 @@ namespace WeltaRia
                 {
                     foreach (Dimension d in this.dimensions)
                     {
-                        if (d.MeasurementKind == MeasurementTypes.WindowWidth)
+                        if (d.MeasurementKind == MeasurementTypes.Width)
                         {
                             this.m_sWidthDimensionName = d.BackendName;
 
@@ -1121,13 +1121,13 @@ namespace WeltaRia
                 if (this.m_sWidthDimensionName != null)
                 {
                     Dimension widthDim = this.dimensions[this.m_sWidthDimensionName];
-                    if (widthDim.MeasurementKind == MeasurementTypes.WindowWidth)
+                    if (widthDim.MeasurementKind == MeasurementTypes.Width)
                     {
-                        if (widthDim.QuestionType == QuestionTypes.UserTyped)
+                        if (widthDim.QuestionType == QuestionTypes.FreeNumeric)
                         {
                             widthDim.SetValueAndAnsweredBy(value, AnsweredBy.User);
                         }
-                        else if (widthDim.QuestionType == QuestionTypes.UserSelects)
+                        else if (widthDim.QuestionType == QuestionTypes.MultiChoiceNumeric)
                         {
                             foreach (Answer a in widthDim.Answers)
                             {
@@ -1148,16 +1148,16 @@ namespace WeltaRia
 
                         foreach (Dimension d in this.dimensions)
                         {
-                            if (d.MeasurementKind == MeasurementTypes.WindowWidth)
+                            if (d.MeasurementKind == MeasurementTypes.Width)
                             {
                                 this.m_sWidthDimensionName = d.BackendName;
 
-                                if (d.QuestionType == QuestionTypes.UserTyped)
+                                if (d.QuestionType == QuestionTypes.FreeNumeric)
                                 {
                                     d.SetValueAndAnsweredBy(value, AnsweredBy.User);
                                     break;
                                 }
-                                else if (d.QuestionType == QuestionTypes.UserSelects)
+                                else if (d.QuestionType == QuestionTypes.MultiChoiceNumeric)
                                 {
                                     foreach (Answer a in d.Answers)
                                     {
@@ -1177,16 +1177,16 @@ namespace WeltaRia
                 {
                     foreach (Dimension d in this.dimensions)
                     {
-                        if (d.MeasurementKind == MeasurementTypes.WindowWidth)
+                        if (d.MeasurementKind == MeasurementTypes.Width)
                         {
                             this.m_sWidthDimensionName = d.BackendName;
 
-                            if (d.QuestionType == QuestionTypes.UserTyped)
+                            if (d.QuestionType == QuestionTypes.FreeNumeric)
                             {
                                 d.SetValueAndAnsweredBy(value, AnsweredBy.User);
                                 break;
                             }
-                            else if (d.QuestionType == QuestionTypes.UserSelects)
+                            else if (d.QuestionType == QuestionTypes.MultiChoiceNumeric)
                             {
                                 foreach (Answer a in d.Answers)
                                 {
@@ -1219,7 +1219,7 @@ namespace WeltaRia
                 if (this.m_sHeightDimensionName != null)
                 {
                     Dimension heightDim = this.dimensions[this.m_sHeightDimensionName];
-                    if (heightDim.MeasurementKind == MeasurementTypes.WindowHeight)
+                    if (heightDim.MeasurementKind == MeasurementTypes.Height)
                     {
                         if (heightDim.CurrentAnswer != null)
                         {
@@ -1236,7 +1236,7 @@ namespace WeltaRia
 
                         foreach (Dimension d in this.dimensions)
                         {
-                            if (d.MeasurementKind == MeasurementTypes.WindowHeight)
+                            if (d.MeasurementKind == MeasurementTypes.Height)
                             {
                                 this.m_sHeightDimensionName = d.BackendName;
 
@@ -1257,7 +1257,7 @@ namespace WeltaRia
                 {
                     foreach (Dimension d in this.dimensions)
                     {
-                        if (d.MeasurementKind == MeasurementTypes.WindowHeight)
+                        if (d.MeasurementKind == MeasurementTypes.Height)
                         {
                             this.m_sHeightDimensionName = d.BackendName;
 
@@ -1281,13 +1281,13 @@ namespace WeltaRia
                 if (this.m_sHeightDimensionName != null)
                 {
                     Dimension heightDim = this.dimensions[this.m_sHeightDimensionName];
-                    if (heightDim.MeasurementKind == MeasurementTypes.WindowHeight)
+                    if (heightDim.MeasurementKind == MeasurementTypes.Height)
                     {
-                        if (heightDim.QuestionType == QuestionTypes.UserTyped)
+                        if (heightDim.QuestionType == QuestionTypes.FreeNumeric)
                         {
                             heightDim.SetValueAndAnsweredBy(value, AnsweredBy.User);
                         }
-                        else if (heightDim.QuestionType == QuestionTypes.UserSelects)
+                        else if (heightDim.QuestionType == QuestionTypes.MultiChoiceNumeric)
                         {
                             foreach (Answer a in heightDim.Answers)
                             {
@@ -1305,16 +1305,16 @@ namespace WeltaRia
 
                         foreach (Dimension d in this.dimensions)
                         {
-                            if (d.MeasurementKind == MeasurementTypes.WindowHeight)
+                            if (d.MeasurementKind == MeasurementTypes.Height)
                             {
                                 this.m_sHeightDimensionName = d.BackendName;
 
-                                if (d.QuestionType == QuestionTypes.UserTyped)
+                                if (d.QuestionType == QuestionTypes.FreeNumeric)
                                 {
                                     d.SetValueAndAnsweredBy(value, AnsweredBy.User);
                                     break;
                                 }
-                                else if (d.QuestionType == QuestionTypes.UserSelects)
+                                else if (d.QuestionType == QuestionTypes.MultiChoiceNumeric)
                                 {
                                     foreach (Answer a in d.Answers)
                                     {
@@ -1334,16 +1334,16 @@ namespace WeltaRia
                 {
                     foreach (Dimension d in this.dimensions)
                     {
-                        if (d.MeasurementKind == MeasurementTypes.WindowHeight)
+                        if (d.MeasurementKind == MeasurementTypes.Height)
                         {
                             this.m_sHeightDimensionName = d.BackendName;
 
-                            if (d.QuestionType == QuestionTypes.UserTyped)
+                            if (d.QuestionType == QuestionTypes.FreeNumeric)
                             {
                                 d.SetValueAndAnsweredBy(value, AnsweredBy.User);
                                 break;
                             }
-                            else if (d.QuestionType == QuestionTypes.UserSelects)
+                            else if (d.QuestionType == QuestionTypes.MultiChoiceNumeric)
                             {
                                 foreach (Answer a in d.Answers)
                                 {

@@ -503,7 +503,7 @@ public partial class Window : AWindow
 		float result = 0f;
 		if (dimension != null)
 		{
-			if (dimension.QuestionType == QuestionTypes.Dimension)
+			if (dimension.QuestionType == QuestionTypes.FreeNumeric)
 			{
 				result = dimension.Value;
 			}
@@ -527,16 +527,16 @@ public partial class Window : AWindow
 		{
 			return;
 		}
-		if (dimension.QuestionType == QuestionTypes.Dimension)
+		if (dimension.QuestionType == QuestionTypes.FreeNumeric)
 		{
-			dimension.SetValueAndAnsweredBy(value, AnsweredBy.Rule);
+			dimension.SetValueAndAnsweredBy(value, AnsweredBy.Code);
 			if (IsWidth)
 			{
 				StickyWidth = true;
 			}
 			return;
 		}
-		if (dimension.QuestionType != QuestionTypes.DropDown)
+		if (dimension.QuestionType != QuestionTypes.MultiChoiceNumeric)
 		{
 			return;
 		}
@@ -544,7 +544,7 @@ public partial class Window : AWindow
 		{
 			if (answer.FloatValue == value)
 			{
-				dimension.SetCurrentAnswerAndAnsweredBy(answer, AnsweredBy.Rule);
+				dimension.SetCurrentAnswerAndAnsweredBy(answer, AnsweredBy.Code);
 				if (!IsWidth)
 				{
 					break;
@@ -845,13 +845,13 @@ public partial class Window : AWindow
 				}
 				switch (question.QuestionType)
 				{
-				case QuestionTypes.Dimension:
-				case QuestionTypes.OpeningSize:
+				case QuestionTypes.FreeNumeric:
+				case QuestionTypes.FreeText:
 					question.SetCurrentFloatValueAndAnsweredBy(item2.FloatValue, item2.AnsweredBy);
 					question.SetCurrentStringValueAndAnsweredBy(item2.StringValue, item2.AnsweredBy);
 					break;
-				case QuestionTypes.DropDown:
-				case QuestionTypes.ListBox:
+				case QuestionTypes.MultiChoiceNumeric:
+				case QuestionTypes.MultiChoiceText:
 				{
 					Answer answer = question.Answers[item2.StringValue];
 					if (answer != null)

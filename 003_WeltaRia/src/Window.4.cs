@@ -1,7 +1,6 @@
 using System;
 using System.Xml;
 using System.Collections;
-using ZALDETIA.Foundation.Utilities;
 
 namespace WeltaRia
 {	
@@ -93,7 +92,7 @@ namespace WeltaRia
             }
             // Enum fields are written as their int values. A value of None is omitted, so a reader
             // must treat a missing element as None.
-            if (m_iProductType != ProductTypes.None)
+            if (m_iProductType != ProductTypes.NotSpecified)
             {
                 myXmlTextWriter.WriteStartElement("producttype");
                 myXmlTextWriter.WriteAttributeString("Value", ((int)m_iProductType).ToString());
@@ -120,7 +119,7 @@ namespace WeltaRia
                 myXmlTextWriter.WriteAttributeString("Value", ((int)m_iSubUnitType).ToString());
                 myXmlTextWriter.WriteEndElement();
             }
-            if (m_iBaseProductType != ProductTypes.None)
+            if (m_iBaseProductType != ProductTypes.NotSpecified)
             {
                 myXmlTextWriter.WriteStartElement("baseproducttype");
                 myXmlTextWriter.WriteAttributeString("Value", ((int)m_iBaseProductType).ToString());
@@ -130,7 +129,7 @@ namespace WeltaRia
                 }
                 myXmlTextWriter.WriteEndElement();
             }
-            if (m_iProductConfiguration != ProductConfigurations.None)
+            if (m_iProductConfiguration != ProductConfigurations.NotSpecified)
             {
                 myXmlTextWriter.WriteStartElement("productconfiguration");
                 myXmlTextWriter.WriteAttributeString("Value", ((int)m_iProductConfiguration).ToString());
@@ -140,7 +139,7 @@ namespace WeltaRia
                 }
                 myXmlTextWriter.WriteEndElement();
             }
-            if ((m_iLocation != StandardWindowLocations.None) && bFullSerialization)
+            if ((m_iLocation != StandardWindowLocations.NotSpecified) && bFullSerialization)
             {
                 myXmlTextWriter.WriteStartElement("windowlocation");
                 myXmlTextWriter.WriteAttributeString("Value", ((int)m_iLocation).ToString());
@@ -241,7 +240,7 @@ namespace WeltaRia
             }
 
             //Unit level Grille App Answered for
-            if (GrilleAppAnsweredBy != AnsweredBy.SpecRule)
+            if (GrilleAppAnsweredBy != AnsweredBy.Code)
             {
                 myXmlTextWriter.WriteStartElement("grilleappansweredby");
                 myXmlTextWriter.WriteAttributeString("Value", Convert.ToString((int) this.GrilleAppAnsweredBy));
@@ -249,7 +248,7 @@ namespace WeltaRia
             }
 
             //Unit level Grille pattern answered for
-            if (GrillePatternAnsweredBy != AnsweredBy.SpecRule)
+            if (GrillePatternAnsweredBy != AnsweredBy.Code)
             {
                 myXmlTextWriter.WriteStartElement("grillepatternansweredby");
                 myXmlTextWriter.WriteAttributeString("Value", Convert.ToString((int) this.GrillePatternAnsweredBy));
@@ -467,7 +466,7 @@ namespace WeltaRia
             // Question groups are written in every mode. The helper receives serParams and decides
             // per mode what to include.
             UnitConfigSerializationHelper.WriteQuestionGroups(myXmlTextWriter, serParams, questionGroups,
-                UnitConfigSerializationHelper.QuestionSerializationLevel.AllQuestions);
+                UnitConfigSerializationHelper.QuestionSerializationLevel.Window);
 
             if (oStainedGlass != null && bFullSerialization)
             {
@@ -632,7 +631,7 @@ namespace WeltaRia
 
             // Dimensions are written in every mode. The helper decides per mode what each
             // dimension contributes.
-            UnitConfigSerializationHelper.WriteDimensions(myXmlTextWriter, serParams, dimensions, UnitConfigSerializationHelper.DimensionSerializationLevel.AllDimensions, libraryobject);
+            UnitConfigSerializationHelper.WriteDimensions(myXmlTextWriter, serParams, dimensions, UnitConfigSerializationHelper.DimensionSerializationLevel.Window, libraryobject);
 
             if (bFullSerialization)
             {
@@ -657,7 +656,7 @@ namespace WeltaRia
             {
                 myXmlTextWriter.WriteStartElement("wrapping");
                 UnitConfigSerializationHelper.WriteQuestionGroups(myXmlTextWriter, serParams, ParentWrapping.QuestionGroups,
-                    UnitConfigSerializationHelper.QuestionSerializationLevel.Wrappings);
+                    UnitConfigSerializationHelper.QuestionSerializationLevel.Wrapping);
                 myXmlTextWriter.WriteEndElement();
             }
 

@@ -6,10 +6,7 @@ using System.Xml;
 using System.Text;
 using DorroTo.RenderControl;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.TraceTool;
 using WeltaRia.Data;
-using WeltaRia.Enums;
-using WeltaRia.Translator;
 using ZALDETIA.CommonLibrary.Preferences;
 
 namespace WeltaRia
@@ -144,7 +141,7 @@ namespace WeltaRia
                                     foreach (Answer answer in ques.Answers)
                                         if (answer.ID == answerid)
                                         {
-                                            ques.SetCurrentAnswerAndAnsweredBy(answer, AnsweredBy.VSA);
+                                            ques.SetCurrentAnswerAndAnsweredBy(answer, AnsweredBy.Code);
                                             break;
                                         }
                                 }
@@ -227,7 +224,7 @@ namespace WeltaRia
             XmlNode templates = node.SelectSingleNode("templates");
             if (templates == null)
             {
-                return dataAccess.GetWindow(wid, parentWindowset);
+                return (AWindow)dataAccess.GetWindow(wid, parentWindowset);
             }
 
             // Series, product type, base product type, configuration and shape must all be
@@ -267,7 +264,7 @@ namespace WeltaRia
                 oTemplateCombo = new WindowTemplateCombo(seriesid, producttype, shape, baseproducttype, productconfig, unittype, splitList);
             }
 
-            return dataAccess.GetWindow(wid, parentWindowset, oTemplateCombo);
+            return (AWindow)dataAccess.GetWindow(wid, parentWindowset, oTemplateCombo);
         }
 
         public sealed override string LoadSerialization(string windowserialization, bool CheckPKUpdate)
@@ -342,7 +339,7 @@ namespace WeltaRia
                 // normal load it is reset to Unknown, and the same rule holds for the next few
                 // type fields.
                 if (!bEDIImport)
-                    m_iShape = WindowTypes.Unknown;
+                    m_iShape = WindowTypes.NotSet;
             }
 
             xAttrNode = windownode.SelectSingleNode("producttype");
@@ -353,7 +350,7 @@ namespace WeltaRia
             else
             {
                 if (!bEDIImport)
-                    m_iProductType = ProductTypes.Unknown;
+                    m_iProductType = ProductTypes.NotSpecified;
             }
 
             xAttrNode = windownode.SelectSingleNode("seriesid");
@@ -370,7 +367,7 @@ namespace WeltaRia
             else
             {
                 if (!bEDIImport)
-                    m_iSubUnitType = SubUnitTypes.NONE;
+                    m_iSubUnitType = SubUnitTypes.None;
             }
 
             xAttrNode = windownode.SelectSingleNode("baseproducttype");
@@ -381,7 +378,7 @@ namespace WeltaRia
             else
             {
                 if (!bEDIImport)
-                    m_iBaseProductType = ProductTypes.Unknown;
+                    m_iBaseProductType = ProductTypes.NotSpecified;
             }
 
             xAttrNode = windownode.SelectSingleNode("productconfiguration");
@@ -392,7 +389,7 @@ namespace WeltaRia
             else
             {
                 if (!bEDIImport)
-                    m_iProductConfiguration = ProductConfigurations.Unknown;
+                    m_iProductConfiguration = ProductConfigurations.NotSpecified;
             }
 
             // Below are from Json Load, but we also support Translator EDI Load in here
@@ -571,7 +568,7 @@ namespace WeltaRia
                     {
                         ErrorMessage = WindowClassLibraryResources.Strings.FailedToLoadAppliedImage,
                         ObjectName = WindowClassLibraryResources.Strings.AppliedImageObjectName,
-                        PKConversionError = PKConversionErrorsType.AssemblyThumbnailError,
+                        PKConversionError = PKConversionErrorsType.QuestionGroup,
                         PKConversionErrorLevel = PKConversionErrorLevels.Error
                     };
                     errors.Add(errtype);
@@ -668,7 +665,7 @@ namespace WeltaRia
                             // This check uses the question type the dimension already has. The
                             // saved questiontype element is applied further down, after edivalue
                             // has been handled.
-                            if (d.QuestionType == QuestionTypes.MultipleChoice)
+                            if (d.QuestionType == QuestionTypes.MultiChoiceText)
                             {
                                 string ediValue = GetAttrValue(xAttrNode, 0);
                                 // Lets do a quick lookup here
@@ -686,7 +683,7 @@ namespace WeltaRia
                                     errtype = new PKConversionErrors();
                                     errtype.ErrorMessage = String.Format(WindowClassLibraryResources.Strings.NoDefaultAnswerForQuestion, backendname);
                                     errtype.ObjectName = ediValue;
-                                    errtype.PKConversionError = PKConversionErrorsType.AssemblyQuestionError;
+                                    errtype.PKConversionError = PKConversionErrorsType.Question;
                                     errtype.PKConversionErrorLevel = PKConversionErrorLevels.Error;
                                     errors.Add(errtype);
                                 } 
@@ -696,8 +693,8 @@ namespace WeltaRia
                                     errtype = new PKConversionErrors();
                                     errtype.ErrorMessage = String.Format(WindowClassLibraryResources.Strings.AnswerHasBeenRemoved, ediValue, backendname);
                                     errtype.ObjectName = ediValue;
-                                    errtype.PKConversionError = PKConversionErrorsType.AssemblyQuestionError;
-                                    errtype.PKConversionErrorLevel = PKConversionErrorLevels.Warn;
+                                    errtype.PKConversionError = PKConversionErrorsType.Question;
+                                    errtype.PKConversionErrorLevel = PKConversionErrorLevels.Warning;
                                     errors.Add(errtype);
                                 }
                             }
@@ -888,8 +885,8 @@ namespace WeltaRia
                         PKConversionErrors errtype = new PKConversionErrors();
                         errtype.ErrorMessage = String.Format(WindowClassLibraryResources.Strings.QuestionGroupHasBeenRemoved, qgName);
                         errtype.ObjectName = qgName;
-                        errtype.PKConversionError = PKConversionErrorsType.AssemblyGroupError;
-                        errtype.PKConversionErrorLevel = PKConversionErrorLevels.Warn;
+                        errtype.PKConversionError = PKConversionErrorsType.QuestionGroup;
+                        errtype.PKConversionErrorLevel = PKConversionErrorLevels.Warning;
                         errors.Add(errtype);
                     }
                 }

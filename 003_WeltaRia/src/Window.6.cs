@@ -5,19 +5,11 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Xml;
 
-using ZALDETIA.Interface;
 using WeltaRia;
-using ZALDETIA.DataAccessInterface;
 using ZALDETIA.PKError;
 using ZALDETIA.CommonLibrary;
 
 using ZALDETIA.CommonLibrary.Preferences;
-using WeltaRiaAppConfig;
-using ZALDETIA.RenderControlInterface;
-using ZALDETIA.WebServicesCommon;
-using ZALDETIA.TraceTool;
-using ZALDETIA.RenderControl;
-using ZALDETIA.Services.MetaFile;
 using System.Drawing.Imaging;
 
 namespace WeltaRia
@@ -31,7 +23,7 @@ namespace WeltaRia
         internal static void LoadQuestions(XmlNode questionsNode, QuestionList questions,
             ITrackQuestionChanges2 changeTracker, MIREVELLibrary libraryobject,
             PKConversionErrorList errors, bool checkPKUpdate, clsPreferencesList prefs, IFormatProvider format,
-            List<KeyValuePair<Guid, string>> questionNameValues, bool trackChangeForEdiValue, bool skipNewQuestionCheck)
+            List<KeyValuePair<Guid, string>> questionNameValues = null, bool trackChangeForEdiValue = false, bool skipNewQuestionCheck = false)
         {
             // A null list is replaced with a local one, so the caller does not see the matched
             // pairs. Pass a list in when CheckForNewQuestionsAndGroups will be run afterwards.
@@ -243,8 +235,8 @@ namespace WeltaRia
 
                             switch (question.QuestionType)
                             {
-                                case QuestionTypes.NoChoice:
-                                case QuestionTypes.MultipleChoice:
+                                case QuestionTypes.MultiChoiceNumeric:
+                                case QuestionTypes.MultiChoiceText:
                                     // For choice questions, edivalue is looked up as an answer key
                                     // by its string. The code does not show which answer field
                                     // that key is matched against.
@@ -275,7 +267,7 @@ namespace WeltaRia
                                                 PKConversionErrors pkerror = new PKConversionErrors();
                                                 pkerror.ErrorMessage = string.Format(WindowClassLibraryResources.Strings.NoDefaultAnswerForQuestion, backendname);
                                                 pkerror.ObjectName = edivalueStr;
-                                                pkerror.PKConversionError = PKConversionErrorsType.ChoiceMissing;
+                                                pkerror.PKConversionError = PKConversionErrorsType.QuestionAnswer;
                                                 pkerror.PKConversionErrorLevel = PKConversionErrorLevels.RequiresInput;
                                                 errors.Add(pkerror);
                                                 // This break leaves the switch and skips the second
@@ -288,12 +280,12 @@ namespace WeltaRia
                                         PKConversionErrors pkerror2 = new PKConversionErrors();
                                         pkerror2.ErrorMessage = string.Format(WindowClassLibraryResources.Strings.AnswerHasBeenRemoved, edivalueStr, backendname);
                                         pkerror2.ObjectName = edivalueStr;
-                                        pkerror2.PKConversionError = PKConversionErrorsType.ChoiceMissing;
+                                        pkerror2.PKConversionError = PKConversionErrorsType.QuestionAnswer;
                                         pkerror2.PKConversionErrorLevel = PKConversionErrorLevels.RequiresInput;
                                         errors.Add(pkerror2);
                                     }
                                     break;
-                                case QuestionTypes.FloatingPoint:
+                                case QuestionTypes.FreeNumeric:
                                     if (trackChangeForEdiValue)
                                     {
                                         changeTracker.TrackQuestionChange(question, (float)Convert.ToDouble(edivalueStr, format), question.AnsweredBy);
@@ -304,7 +296,7 @@ namespace WeltaRia
                                     }
                                     gotanswer = true;
                                     break;
-                                case QuestionTypes.Alphanumeric:
+                                case QuestionTypes.FreeText:
                                     if (trackChangeForEdiValue)
                                     {
                                         changeTracker.TrackQuestionChange(question, edivalueStr, question.AnsweredBy);
@@ -323,8 +315,8 @@ namespace WeltaRia
                         // reporting below.
                         switch (question.QuestionType)
                         {
-                            case QuestionTypes.Alphanumeric:
-                            case QuestionTypes.FloatingPoint:
+                            case QuestionTypes.FreeText:
+                            case QuestionTypes.FreeNumeric:
                                 gotanswer = true;
                                 break;
                         }
@@ -362,7 +354,7 @@ namespace WeltaRia
                                                     // preference value.
                                                     if ((adisplay == pr.AnswerName.Trim().ToUpper()) || (adisplay == pr.AnswerValue.Trim().ToUpper()))
                                                     {
-                                                        changeTracker.TrackQuestionChange(question, a, AnsweredBy.PreferenceFile);
+                                                        changeTracker.TrackQuestionChange(question, a, AnsweredBy.Preferences);
                                                         gotanswer = true;
                                                         break;
                                                     }
@@ -381,7 +373,7 @@ namespace WeltaRia
                                     PKConversionErrors pkerror = new PKConversionErrors();
                                     pkerror.ErrorMessage = string.Format(WindowClassLibraryResources.Strings.AnswerHasBeenRemoved, currentanswername, displayname);
                                     pkerror.ObjectName = currentanswername;
-                                    pkerror.PKConversionError = PKConversionErrorsType.ChoiceMissing;
+                                    pkerror.PKConversionError = PKConversionErrorsType.QuestionAnswer;
                                     pkerror.PKConversionErrorLevel = PKConversionErrorLevels.RequiresInput;
                                     errors.Add(pkerror);
                                 }
@@ -390,7 +382,7 @@ namespace WeltaRia
                                     PKConversionErrors pkerror = new PKConversionErrors();
                                     pkerror.ErrorMessage = string.Format(WindowClassLibraryResources.Strings.NoDefaultAnswerForQuestion, displayname);
                                     pkerror.ObjectName = currentanswername;
-                                    pkerror.PKConversionError = PKConversionErrorsType.ChoiceMissing;
+                                    pkerror.PKConversionError = PKConversionErrorsType.QuestionAnswer;
                                     pkerror.PKConversionErrorLevel = PKConversionErrorLevels.Warning;
                                     errors.Add(pkerror);
                                 }
@@ -399,7 +391,7 @@ namespace WeltaRia
                                     PKConversionErrors pkerror = new PKConversionErrors();
                                     pkerror.ErrorMessage = string.Format(WindowClassLibraryResources.Strings.AnswerHasBeenRemoved, currentanswername, displayname);
                                     pkerror.ObjectName = currentanswername;
-                                    pkerror.PKConversionError = PKConversionErrorsType.ChoiceMissing;
+                                    pkerror.PKConversionError = PKConversionErrorsType.QuestionAnswer;
                                     pkerror.PKConversionErrorLevel = PKConversionErrorLevels.RequiresInput;
                                     errors.Add(pkerror);
                                 }
@@ -408,7 +400,7 @@ namespace WeltaRia
                                     PKConversionErrors pkerror = new PKConversionErrors();
                                     pkerror.ErrorMessage = string.Format(WindowClassLibraryResources.Strings.AnswerHasBeenRemoved, currentanswername, displayname);
                                     pkerror.ObjectName = currentanswername;
-                                    pkerror.PKConversionError = PKConversionErrorsType.ChoiceMissing;
+                                    pkerror.PKConversionError = PKConversionErrorsType.QuestionAnswer;
                                     pkerror.PKConversionErrorLevel = PKConversionErrorLevels.Warning;
                                     errors.Add(pkerror);
                                 }
@@ -420,7 +412,7 @@ namespace WeltaRia
                                     PKConversionErrors pkerror = new PKConversionErrors();
                                     pkerror.ErrorMessage = string.Format(WindowClassLibraryResources.Strings.NoDefaultAnswerForQuestion, displayname);
                                     pkerror.ObjectName = currentanswername;
-                                    pkerror.PKConversionError = PKConversionErrorsType.ChoiceMissing;
+                                    pkerror.PKConversionError = PKConversionErrorsType.QuestionAnswer;
                                     pkerror.PKConversionErrorLevel = PKConversionErrorLevels.Warning;
                                     errors.Add(pkerror);
                                 }
@@ -429,7 +421,7 @@ namespace WeltaRia
                                     PKConversionErrors pkerror = new PKConversionErrors();
                                     pkerror.ErrorMessage = string.Format(WindowClassLibraryResources.Strings.AnswerHasBeenRemoved, currentanswername, displayname);
                                     pkerror.ObjectName = currentanswername;
-                                    pkerror.PKConversionError = PKConversionErrorsType.ChoiceMissing;
+                                    pkerror.PKConversionError = PKConversionErrorsType.QuestionAnswer;
                                     pkerror.PKConversionErrorLevel = PKConversionErrorLevels.Warning;
                                     errors.Add(pkerror);
                                 }
@@ -444,7 +436,7 @@ namespace WeltaRia
                         PKConversionErrors pkerror = new PKConversionErrors();
                         pkerror.ErrorMessage = string.Format(WindowClassLibraryResources.Strings.QuestionHasBeenRemoved, displayname);
                         pkerror.ObjectName = displayname;
-                        pkerror.PKConversionError = PKConversionErrorsType.QuestionMissing;
+                        pkerror.PKConversionError = PKConversionErrorsType.Question;
                         pkerror.PKConversionErrorLevel = PKConversionErrorLevels.RequiresInput;
                         errors.Add(pkerror);
                     }
@@ -482,7 +474,7 @@ namespace WeltaRia
                     PKConversionErrors pkerror = new PKConversionErrors();
                     pkerror.ErrorMessage = string.Format(WindowClassLibraryResources.Strings.QuestionHasBeenAdded, question.DisplayName);
                     pkerror.ObjectName = question.DisplayName;
-                    pkerror.PKConversionError = PKConversionErrorsType.QuestionMissing;
+                    pkerror.PKConversionError = PKConversionErrorsType.Question;
                     pkerror.PKConversionErrorLevel = PKConversionErrorLevels.RequiresInput;
                     errors.Add(pkerror);
                 }
@@ -516,7 +508,7 @@ namespace WeltaRia
                     PKConversionErrors pkerror = new PKConversionErrors();
                     pkerror.ErrorMessage = string.Format(WindowClassLibraryResources.Strings.QuestionGroupHasBeenAdded, qg.Name);
                     pkerror.ObjectName = qg.Name;
-                    pkerror.PKConversionError = PKConversionErrorsType.QuestionMissing;
+                    pkerror.PKConversionError = PKConversionErrorsType.Question;
                     pkerror.PKConversionErrorLevel = PKConversionErrorLevels.RequiresInput;
                     errors.Add(pkerror);
                     foreach (Question question in qg.Questions)
@@ -524,7 +516,7 @@ namespace WeltaRia
                         pkerror = new PKConversionErrors();
                         pkerror.ErrorMessage = string.Format(WindowClassLibraryResources.Strings.QuestionHasBeenAdded, question.DisplayName);
                         pkerror.ObjectName = question.DisplayName;
-                        pkerror.PKConversionError = PKConversionErrorsType.QuestionMissing;
+                        pkerror.PKConversionError = PKConversionErrorsType.Question;
                         pkerror.PKConversionErrorLevel = PKConversionErrorLevels.RequiresInput;
                         errors.Add(pkerror);
                     }
@@ -556,7 +548,7 @@ namespace WeltaRia
         /// <param name="node">XmlNode from where the specified attribute is to be taken</param>
         /// <param name="Count">Attribute count</param>
         /// <returns>Parameter value</returns>
-        private static string GetAttrValue(XmlNode node, int Count)
+        private static string GetAttrValue(XmlNode node, int Count = 0)
         {
             // This throws if the node has fewer than Count+1 attributes, and a node with no
             // attributes throws as well. Callers depend on the XML putting the value in the

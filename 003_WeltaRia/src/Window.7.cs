@@ -6,7 +6,6 @@ using System.Runtime.CompilerServices;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.Data;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.UserSecurity;
 
 namespace WeltaRia
 {

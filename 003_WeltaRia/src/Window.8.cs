@@ -221,7 +221,7 @@ namespace WeltaRia
             int hashcode = 0;
             switch (oQ.QuestionType)
             {
-                case QuestionTypes.List:
+                case QuestionTypes.MultiChoiceNumeric:
                     if (oQ.CurrentAnswer != null)
                     {
                         // List answers are hashed by their FloatValue rather than their text, so
@@ -229,16 +229,16 @@ namespace WeltaRia
                         hashcode = oQ.CurrentAnswer.FloatValue.GetHashCode();
                     }
                     break;
-                case QuestionTypes.Text:
+                case QuestionTypes.MultiChoiceText:
                     if (oQ.CurrentAnswer != null && oQ.CurrentAnswer.StringValue != null)
                     {
                         hashcode = oQ.CurrentAnswer.StringValue.GetHashCode();
                     }
                     break;
-                case QuestionTypes.Float:
+                case QuestionTypes.FreeNumeric:
                     hashcode = oQ.CurrentFloatValue.GetHashCode();
                     break;
-                case QuestionTypes.String:
+                case QuestionTypes.FreeText:
                     if (oQ.CurrentStringValue != null)
                     {
                         hashcode = oQ.CurrentStringValue.GetHashCode();
@@ -257,22 +257,22 @@ namespace WeltaRia
         {
             switch (oQ.QuestionType)
             {
-                case QuestionTypes.List:
+                case QuestionTypes.MultiChoiceNumeric:
                     if (oQ.CurrentAnswer != null)
                     {
                         ParentSubUnitNames += oQ.CurrentAnswer.FloatValue.ToString();
                     }
                     break;
-                case QuestionTypes.Text:
+                case QuestionTypes.MultiChoiceText:
                     if (oQ.CurrentAnswer != null && oQ.CurrentAnswer.StringValue != null)
                     {
                         ParentSubUnitNames += oQ.CurrentAnswer.StringValue;
                     }
                     break;
-                case QuestionTypes.Float:
+                case QuestionTypes.FreeNumeric:
                     ParentSubUnitNames += oQ.CurrentFloatValue.ToString();
                     break;
-                case QuestionTypes.String:
+                case QuestionTypes.FreeText:
                     if (oQ.CurrentStringValue != null)
                     {
                         ParentSubUnitNames += oQ.CurrentStringValue;
@@ -297,16 +297,16 @@ namespace WeltaRia
             {
                 switch (oD.QuestionType)
                 {
-                    case QuestionTypes.Text:
-                    case QuestionTypes.String:
+                    case QuestionTypes.MultiChoiceText:
+                    case QuestionTypes.FreeText:
                         break;
-                    case QuestionTypes.List:
+                    case QuestionTypes.MultiChoiceNumeric:
                         if (oD.CurrentAnswer != null)
                         {
                             hashcode = oD.CurrentAnswer.FloatValue.GetHashCode();
                         }
                         break;
-                    case QuestionTypes.Float:
+                    case QuestionTypes.FreeNumeric:
                         hashcode = oD.Value.GetHashCode();
                         break;
                 }                
@@ -325,16 +325,16 @@ namespace WeltaRia
             {
                 switch (oD.QuestionType)
                 {
-                    case QuestionTypes.Text:
-                    case QuestionTypes.String:
+                    case QuestionTypes.MultiChoiceText:
+                    case QuestionTypes.FreeText:
                         break;
-                    case QuestionTypes.List:
+                    case QuestionTypes.MultiChoiceNumeric:
                         if (oD.CurrentAnswer != null)
                         {
                             ParentSubnUnitNames += oD.CurrentAnswer.FloatValue.ToString();
                         }
                         break;
-                    case QuestionTypes.Float:
+                    case QuestionTypes.FreeNumeric:
                         ParentSubnUnitNames += oD.Value.ToString();
                         break;
                 }                
@@ -359,14 +359,14 @@ namespace WeltaRia
                     AnsweredBy origansweredBy = question.AnsweredBy;
                     switch (question.QuestionType)
                     {
-                        case QuestionTypes.Float:
+                        case QuestionTypes.FreeNumeric:
                             TrackQuestionChange(question, question.CurrentFloatValue, question.AnsweredBy);
                             break;
-                        case QuestionTypes.String:
+                        case QuestionTypes.FreeText:
                             TrackQuestionChange(question, question.CurrentStringValue, question.AnsweredBy);
                             break;
-                        case QuestionTypes.List:
-                        case QuestionTypes.Text:
+                        case QuestionTypes.MultiChoiceNumeric:
+                        case QuestionTypes.MultiChoiceText:
                             {
                                 // A List or Text question without a current answer is tracked with
                                 // its first answer. If it has no answers at all, nothing is
@@ -642,7 +642,7 @@ namespace WeltaRia
                 {
                     if (dim.Answers.Count > 0)
                     {
-                        dim.QuestionType = QuestionTypes.List;
+                        dim.QuestionType = QuestionTypes.MultiChoiceNumeric;
                         matchedDimensions = false;
                         foreach (Answer oA in dim.Answers)
                         {
@@ -658,7 +658,7 @@ namespace WeltaRia
                         if (!matchedDimensions)
                         {
                             dim.Value = 0;
-                            dim.AnsweredBy = AnsweredBy.Invalid;
+                            dim.AnsweredBy = AnsweredBy.Unknown;
                         }
                     }
                 }
@@ -695,12 +695,12 @@ namespace WeltaRia
             {
                 if (dim.Visible)
                 {
-                    dim.QuestionType = QuestionTypes.Float;
+                    dim.QuestionType = QuestionTypes.FreeNumeric;
                     if (dim.CurrentAnswer != null)
                     {
                         dim.Value = dim.CurrentAnswer.FloatValue;
                     }
-                    dim.SetCurrentAnswerAndAnsweredBy(null, AnsweredBy.Invalid);
+                    dim.SetCurrentAnswerAndAnsweredBy(null, AnsweredBy.Unknown);
                 }
             }
             #region PPL Performance settings

@@ -7,7 +7,6 @@ using System.Windows.Forms;
 using ZALDETIA;
 using ZALDETIA.CommonLibrary;
 using DorroTo.RenderControl.Primes;
-using ZALDETIA.DataAccessLayer;
 using WeltaRia.Data;
 using ZALDETIA.PKError;
 using TraceTool;
@@ -118,7 +117,7 @@ namespace WeltaRia
                 }
                 catch (System.Exception ex)
                 {
-                    if (!PKError.clsPKError.HandleError(ex))
+                    if (!clsPKError.HandleError(ex))
                         throw;
                 }
 
@@ -136,7 +135,7 @@ namespace WeltaRia
                 }
                 catch (System.Exception ex)
                 {
-                    if (!PKError.clsPKError.HandleError(ex))
+                    if (!clsPKError.HandleError(ex))
                         throw;
                 }
             }
@@ -194,11 +193,11 @@ namespace WeltaRia
             // are otherwise rejected.
             if (!overrideSizeValue.HasValue)
             {
-                if (measurementType == MeasurementTypes.CallWidth)
+                if (measurementType == MeasurementTypes.CalloutWidth)
                 {
                     sizeValue = this.Width;
                 }
-                else if (measurementType == MeasurementTypes.CallHeight)
+                else if (measurementType == MeasurementTypes.CalloutHeight)
                 {
                     sizeValue = this.Height;
                 }
@@ -297,7 +296,7 @@ namespace WeltaRia
         {
             return SetGrilleQuestionToAnswer(questionToSet, answerValue,
                                              isGrilleAppQuestion,
-                                             answerMustBeVisible, AnsweredBy.Engine);
+                                             answerMustBeVisible, AnsweredBy.Code);
         }
 
         /// <summary>
@@ -369,7 +368,7 @@ namespace WeltaRia
                     }
                     break;
 
-                case QuestionTypes.MultipleChoice:
+                case QuestionTypes.MultiChoiceText:
                     // Only the first matching answer that may be used is applied. A match that is
                     // hidden when visibility is required is skipped, and later answers with the
                     // same name are still tried.
@@ -398,7 +397,7 @@ namespace WeltaRia
 
                     break;
 
-                case QuestionTypes.EquipmentRawDataQuestion:
+                case QuestionTypes.MultiChoiceNumeric:
                     // Every matching answer is checked; the loop does not stop
                     // at the first match.
                     foreach (Answer answer in questionToSet.Answers)

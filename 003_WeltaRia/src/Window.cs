@@ -4,7 +4,6 @@ using System.Collections.Generic;
 using ZALDETIA.CommonLibrary;
 using DorroTo.RenderControl;
 using DorroTo.RenderControl.Primes;
-using ZALDETIA.TraceTool;
 using ZALDETIA.User;
 
 namespace WeltaRia
@@ -64,7 +63,7 @@ namespace WeltaRia
 		private int numberofunits;
 		private ConfigNameValue vConfigNameValues;
 		private System.Collections.Hashtable m_ahPropertyBag;
-		private User.clsUser oUser;
+		private clsUser oUser;
 		private bool bCustom;
 		private StandardList standards;
 		private string sUserSecurityXML = "";
@@ -112,9 +111,9 @@ namespace WeltaRia
 		private WindowTemplateCombo m_CurrentTemplates = null;
 		private bool m_LoadedFromTemplate = false;
 		private WindowObjectTypes m_iObjectType = WindowObjectTypes.Modular;
-		private ProductTypes m_iProductType = ProductTypes.None;
-		private ProductTypes m_iBaseProductType = ProductTypes.None;
-		private ProductConfigurations m_iProductConfiguration = ProductConfigurations.None;
+		private ProductTypes m_iProductType = ProductTypes.NotSpecified;
+		private ProductTypes m_iBaseProductType = ProductTypes.NotSpecified;
+		private ProductConfigurations m_iProductConfiguration = ProductConfigurations.NotSpecified;
 		private int m_iSeriesID = 0;
 		private DetachedAnswerList m_DetachedAnswers;
 		private StandardWindowLocations m_iLocation = StandardWindowLocations.Center;
@@ -193,9 +192,9 @@ namespace WeltaRia
 			m_CurrentTemplates = null;
 			m_LoadedFromTemplate = false;
 			m_iObjectType = WindowObjectTypes.Modular;
-			m_iProductType = ProductTypes.None;
-			m_iBaseProductType = ProductTypes.None;
-			m_iProductConfiguration = ProductConfigurations.None;
+			m_iProductType = ProductTypes.NotSpecified;
+			m_iBaseProductType = ProductTypes.NotSpecified;
+			m_iProductConfiguration = ProductConfigurations.NotSpecified;
 			m_iSeriesID = 0;
 			m_DetachedAnswers = null;
 			m_iLocation = StandardWindowLocations.Center;
@@ -212,12 +211,12 @@ namespace WeltaRia
 			gBackendID = System.Guid.NewGuid();
 			m_iDrawingReferenceID = -1;
 			PerformanceRatingValues = new PerformanceRatingValueList();
-			DisplayPerformanceData = Window.PerformanceDataVisibility.HideAll;
+			DisplayPerformanceData = PerformanceDataVisibility.AlwaysHide;
 
 			m_iEntryDoorGroupID = 0;
 
-			GrillePatternAnsweredBy = AnsweredBy.ByRE;
-			GrilleAppAnsweredBy = AnsweredBy.ByRE;
+			GrillePatternAnsweredBy = AnsweredBy.Code;
+			GrilleAppAnsweredBy = AnsweredBy.Code;
 		}
 
         /// <summary>
@@ -607,7 +606,7 @@ namespace WeltaRia
 			//we need to pull in grilles as it is showing theobject even when the subunit type is set to glass if the grilles on glass option 
 			//is turned on in the site that we are working with
 			if (!loadGrilles && (templates.SubUnitType == SubUnitTypes.Glass) && LibraryObject != null && LibraryObject.ParadigmPlusAppConfig != null
-				&& LibraryObject.ParadigmPlusAppConfig.GrillesOnGlassSubunits)
+				&& LibraryObject.ParadigmPlusAppConfigTyped.GrillesOnGlassSubunits)
 			{
 				//we need to pull in grilles for the subunit glass so set the boolean variable back to true
 				loadGrilles = true;
@@ -635,10 +634,10 @@ namespace WeltaRia
 			{
 				foreach (DetachedAnswer item in m_DetachedAnswers)
 				{
-					ZALDETIA.CommonLibrary.QuestionGroup group = questionGroups[item.QuestionGroupID];
+					QuestionGroup group = questionGroups[item.QuestionGroupID];
 					if ((group != null))
 					{
-						ZALDETIA.CommonLibrary.Question question = group.Questions[item.QuestionID];
+						Question question = group.Questions[item.QuestionID];
 						if ((question != null))
 						{
 							if ((question.Answers[item.Answer.ID] == null))
@@ -698,12 +697,12 @@ namespace WeltaRia
 					// When the library config flag is set, questions reset to unanswered instead
 					// of to their default answer. Without a library object or config, the default
 					// answer is used.
-					newquestion.ResetAnswer(LibraryObject != null && LibraryObject.ParadigmPlusAppConfig != null ? LibraryObject.ParadigmPlusAppConfig.ApplyUnansweredInsteadOfDefaultAnswer : false);
+					newquestion.ResetAnswer(LibraryObject != null && LibraryObject.ParadigmPlusAppConfig != null ? LibraryObject.ParadigmPlusAppConfigTyped.ApplyUnansweredInsteadOfDefaultAnswer : false);
 
 					//Checking for null / empty lists *should not* be necessary
 					//but these *nulls* are gettin on my nerves.
 
-					if (newquestion.QuestionType == QuestionTypes.CheckBox || newquestion.QuestionType == QuestionTypes.ComboBox)
+					if (newquestion.QuestionType == QuestionTypes.MultiChoiceText || newquestion.QuestionType == QuestionTypes.MultiChoiceNumeric)
 					{
 						if (newquestion.Answers.Count == 0)
 						{
@@ -894,7 +893,7 @@ namespace WeltaRia
                     }
                     else
                     {
-                        bomlist.BillOfMaterialsDirty = true;
+                        boms.BillOfMaterialsDirty = true;
                         pricingmodifiers.PricingModifiersDirty = true;
                     }
                 }

@@ -133,12 +133,12 @@ namespace WeltaRia
         public static void AddDebugTrace(AGrilleEngine w, String Name)
         {
             if (w != null && w.ParadigmPlusAppConfig != null)
-                if (w.ParadigmPlusAppConfig.Trace)
+                if (w.ParadigmPlusAppConfigTyped.Trace)
                 {
                     TTrace.Debug.Indent(Name);
-                    if (w.ParadigmPlusAppConfig.TraceShowCaller)
+                    if (w.ParadigmPlusAppConfigTyped.TraceShowCaller)
                         TraceTool.TTrace.Debug.SendCaller("Caller", 2);
-                    if (w.ParadigmPlusAppConfig.TraceShowStack)
+                    if (w.ParadigmPlusAppConfigTyped.TraceShowStack)
                         TraceTool.TTrace.Debug.SendStack("Stack", 2);
                 }
         }
@@ -146,7 +146,7 @@ namespace WeltaRia
         public static void SendDebugObject(AGrilleEngine w, String Message, Object data)
         {
             if (w != null && w.ParadigmPlusAppConfig != null)
-                if (w.ParadigmPlusAppConfig.Trace)
+                if (w.ParadigmPlusAppConfigTyped.Trace)
                 {
                     TraceTool.TTrace.Debug.SendObject(Message, data);
                 }
@@ -155,7 +155,7 @@ namespace WeltaRia
         public static void EndDebugTrace(AGrilleEngine w)
         {
             if (w != null && w.ParadigmPlusAppConfig != null)
-                if (w.ParadigmPlusAppConfig.Trace)
+                if (w.ParadigmPlusAppConfigTyped.Trace)
                 {
                     TTrace.Debug.UnIndent("End");
                 }
@@ -167,12 +167,12 @@ namespace WeltaRia
         public static void AddDebugTrace(AGrilleApp w, String Name)
         {
             if (w != null && w.ParadigmPlusAppConfig != null)
-                if (w.ParadigmPlusAppConfig.Trace)
+                if (w.ParadigmPlusAppConfigTyped.Trace)
                 {
                     TTrace.Debug.Indent(Name);
-                    if (w.ParadigmPlusAppConfig.TraceShowCaller)
+                    if (w.ParadigmPlusAppConfigTyped.TraceShowCaller)
                         TraceTool.TTrace.Debug.SendCaller("Caller", 2);
-                    if (w.ParadigmPlusAppConfig.TraceShowStack)
+                    if (w.ParadigmPlusAppConfigTyped.TraceShowStack)
                         TraceTool.TTrace.Debug.SendStack("Stack", 2);
                 }
         }
@@ -180,7 +180,7 @@ namespace WeltaRia
         public static void SendDebugObject(AGrilleApp w, String Message, Object data)
         {
             if (w != null && w.ParadigmPlusAppConfig != null)
-                if (w.ParadigmPlusAppConfig.Trace)
+                if (w.ParadigmPlusAppConfigTyped.Trace)
                 {
                     TraceTool.TTrace.Debug.SendObject(Message, data);
                 }
@@ -189,7 +189,7 @@ namespace WeltaRia
         public static void EndDebugTrace(AGrilleApp w)
         {
             if (w != null && w.ParadigmPlusAppConfig != null)
-                if (w.ParadigmPlusAppConfig.Trace)
+                if (w.ParadigmPlusAppConfigTyped.Trace)
                 {
                     TTrace.Debug.UnIndent("End");
                 }
@@ -201,12 +201,12 @@ namespace WeltaRia
         public static void AddDebugTrace(AGrillePattern w, String Name)
         {
             if (w != null && w.ParadigmPlusAppConfig != null)
-                if (w.ParadigmPlusAppConfig.Trace)
+                if (w.ParadigmPlusAppConfigTyped.Trace)
                 {
                     TTrace.Debug.Indent(Name);
-                    if (w.ParadigmPlusAppConfig.TraceShowCaller)
+                    if (w.ParadigmPlusAppConfigTyped.TraceShowCaller)
                         TraceTool.TTrace.Debug.SendCaller("Caller", 2);
-                    if (w.ParadigmPlusAppConfig.TraceShowStack)
+                    if (w.ParadigmPlusAppConfigTyped.TraceShowStack)
                         TraceTool.TTrace.Debug.SendStack("Stack", 2);
                 }
         }
@@ -214,7 +214,7 @@ namespace WeltaRia
         public static void SendDebugObject(AGrillePattern w, String Message, Object data)
         {
             if (w != null && w.ParadigmPlusAppConfig != null)
-                if (w.ParadigmPlusAppConfig.Trace)
+                if (w.ParadigmPlusAppConfigTyped.Trace)
                 {
                     TraceTool.TTrace.Debug.SendObject(Message, data);
                 }
@@ -223,7 +223,7 @@ namespace WeltaRia
         public static void EndDebugTrace(AGrillePattern w)
         {
             if (w != null && w.ParadigmPlusAppConfig != null)
-                if (w.ParadigmPlusAppConfig.Trace)
+                if (w.ParadigmPlusAppConfigTyped.Trace)
                 {
                     TTrace.Debug.UnIndent("End");
                 }
@@ -236,12 +236,12 @@ namespace WeltaRia
         public static void AddDebugTrace(AParametric w, String Name)
         {
             if (w != null && w.ParadigmPlusAppConfig != null)
-                if (w.ParadigmPlusAppConfig.Trace)
+                if (w.ParadigmPlusAppConfigTyped.Trace)
                 {
                     TTrace.Debug.Indent(Name);
-                    if (w.ParadigmPlusAppConfig.TraceShowCaller)
+                    if (w.ParadigmPlusAppConfigTyped.TraceShowCaller)
                         TraceTool.TTrace.Debug.SendCaller("Caller", 2);
-                    if (w.ParadigmPlusAppConfig.TraceShowStack)
+                    if (w.ParadigmPlusAppConfigTyped.TraceShowStack)
                         TraceTool.TTrace.Debug.SendStack("Stack", 2);
                 }
         }
@@ -249,7 +249,7 @@ namespace WeltaRia
         public static void SendDebugObject(AParametric w, String Message, Object data)
         {
             if (w != null && w.ParadigmPlusAppConfig != null)
-                if (w.ParadigmPlusAppConfig.Trace)
+                if (w.ParadigmPlusAppConfigTyped.Trace)
                 {
                     TraceTool.TTrace.Debug.SendObject(Message, data);
                 }
@@ -258,7 +258,7 @@ namespace WeltaRia
         public static void EndDebugTrace(AParametric w)
         {
             if (w != null && w.ParadigmPlusAppConfig != null)
-                if (w.ParadigmPlusAppConfig.Trace)
+                if (w.ParadigmPlusAppConfigTyped.Trace)
                 {
                     TTrace.Debug.UnIndent("End");
                 }

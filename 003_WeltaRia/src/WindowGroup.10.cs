@@ -6,9 +6,7 @@ using System.Windows.Forms;
 using System.Xml.XPath;
 
 
-using PKError;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.WebServicesCommon;
 
 namespace WeltaRia
 {
@@ -387,7 +385,7 @@ namespace WeltaRia
                 m.CommonDLL.PKGeneratedLineID = om.CommonDLL.PKGeneratedLineID;
 
                 // Clones the warranties so that the two groups do not share one object.
-                m.CommonDLL.WarrantiesAssigned = om.CommonDLL.WarrantiesAssigned == null ? null : (ZALDETIA.User.Business.CommonExternalDLLUltility.WarrantiesInfo)om.CommonDLL.WarrantiesAssigned.Clone();
+                m.CommonDLL.WarrantiesAssigned = om.CommonDLL.WarrantiesAssigned == null ? null : (LineItemWarrantyList)om.CommonDLL.WarrantiesAssigned.Clone();
             }
 
             m.CommonDLL.SpecialOrderBOM = om.CommonDLL.SpecialOrderBOM;
@@ -425,22 +423,22 @@ namespace WeltaRia
                             {
                                 switch (q.QuestionType)
                                 {
-                                    case QuestionTypes.Number:
+                                    case QuestionTypes.FreeNumeric:
                                         q.AnsweredBy = qo.AnsweredBy;
                                         q.CurrentFloatValue = qo.CurrentFloatValue;
                                         q.Locked = qo.Locked;
                                         q.Visible = qo.Visible;
                                         q.StopType = qo.StopType;
                                         break;
-                                    case QuestionTypes.String:
+                                    case QuestionTypes.FreeText:
                                         q.AnsweredBy = qo.AnsweredBy;
                                         q.CurrentStringValue = qo.CurrentStringValue;
                                         q.Locked = qo.Locked;
                                         q.Visible = qo.Visible;
                                         q.StopType = qo.StopType;
                                         break;
-                                    case QuestionTypes.DropDown:
-                                    case QuestionTypes.RadioButton:
+                                    case QuestionTypes.MultiChoiceNumeric:
+                                    case QuestionTypes.MultiChoiceText:
                                         q.AnsweredBy = qo.AnsweredBy;
                                         // Answers are matched by backend name within the new
                                         // question's own answer list. If there is no match, the
@@ -527,7 +525,7 @@ namespace WeltaRia
         /// </summary>
         private void ModifyHMulls(bool LookAtWrapUnitSeparately)
         {
-            if (this.m_eCalculateStartYsVersion != CalculateStartYsVersions.Default)
+            if (this.m_eCalculateStartYsVersion != CalculateStartYsVersions.Original)
                 return;
 
             if (this.ParadigmPlusAppConfig == null || !this.ParadigmPlusAppConfig.SplitHMullsBasedOnVMulls)
@@ -793,7 +791,7 @@ namespace WeltaRia
             int ExpectedAPP = 0;
             foreach (AWindowset LowerLeftWindowset in lLowerLeftWindowsets)
             {
-                MullTypes topMullType = MullTypes.MulledWithMull;
+                MullTypes topMullType = MullTypes.AlignedWith;
                 if (LowerLeftWindowset.TopMulls.Count != 0)
                     topMullType = LowerLeftWindowset.TopMulls[0].MullType;
 
@@ -849,7 +847,7 @@ namespace WeltaRia
                     return false;
                 case MullTypes.LeftMull:
                     return VMullType == MullTypes.CornerMull;
-                case MullTypes.MulledWithMull:
+                case MullTypes.AlignedWith:
                     return VMullType == MullTypes.LeftMull || VMullType == MullTypes.CornerMull;
                 case MullTypes.RightMull:
                     return true;

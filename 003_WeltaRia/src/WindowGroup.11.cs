@@ -291,7 +291,7 @@ namespace WeltaRia
 				{
 					// Despite the name, this only reports whether any mull of type With exists;
 					// positions are never compared.
-					if (m.MullType == MullTypes.With)
+					if (m.MullType == MullTypes.AlignedWith)
 					{
 						if (VerticalMullsOnly == false || m.MullOrientation == MullOrientations.Vertical)
 						{
@@ -468,7 +468,7 @@ namespace WeltaRia
 			foreach (Mull m in mlist)
 			{
 				// With mulls are excluded because they join units without adding any size.
-				if (m.MullOrientation == or && m.MullType != MullTypes.With)
+				if (m.MullOrientation == or && m.MullType != MullTypes.AlignedWith)
 				{
 					dsize += m.Value;
 				}
@@ -696,10 +696,10 @@ namespace WeltaRia
 		[Obsolete("You may use the overloaded method which requires to pass in AnsweredBy parameter", false)]
 		public sealed override void TrackQuestionChange(Question question,Answer answer) 
 		{
-			this.TrackQuestionChange(question, answer, Data.AnsweredBy.User);
+			this.TrackQuestionChange(question, answer, AnsweredBy.User);
 		}
 
-		public sealed override void TrackQuestionChange(Question question,Answer answer, Data.AnsweredBy answeredBy) 
+		public sealed override void TrackQuestionChange(Question question,Answer answer, AnsweredBy answeredBy) 
 		{
 			WindowClassLibTraceHelper.AddDebugTrace(this, "WindowGroup TrackQuestionChange");
 
@@ -718,10 +718,10 @@ namespace WeltaRia
 		[Obsolete("You may use the overloaded method which requires to pass in AnsweredBy parameter", false)]
 		public sealed override void TrackQuestionChange(Question question,string stringvalue)
 		{
-			this.TrackQuestionChange(question, stringvalue, Data.AnsweredBy.User);
+			this.TrackQuestionChange(question, stringvalue, AnsweredBy.User);
 		}
 
-		public sealed override void TrackQuestionChange(Question question, string stringvalue, Data.AnsweredBy answeredBy)
+		public sealed override void TrackQuestionChange(Question question, string stringvalue, AnsweredBy answeredBy)
 		{
 			
 			return;
@@ -730,10 +730,10 @@ namespace WeltaRia
 		[Obsolete("You may use the overloaded method which requires to pass in AnsweredBy parameter", false)]
 		public sealed override void  TrackQuestionChange(Question question,float floatvalue)  
 		{
-			this.TrackQuestionChange(question, floatvalue, Data.AnsweredBy.User);
+			this.TrackQuestionChange(question, floatvalue, AnsweredBy.User);
 		}
 
-		public sealed override void TrackQuestionChange(Question question, float floatvalue, Data.AnsweredBy answeredBy)
+		public sealed override void TrackQuestionChange(Question question, float floatvalue, AnsweredBy answeredBy)
 		{
 			WindowClassLibTraceHelper.AddDebugTrace(this, "WindowGroup TrackQuestionChange");
 
@@ -791,7 +791,7 @@ namespace WeltaRia
 			if(this.windowSets.Count > 0 && this.HasCustomMullUnits())
 			{
 				// Additional verification when Setting up Cutom Mulling Unit
-				if( m_eMullingWorkflow == MullingWorkflows.CustomInclusion )
+				if( m_eMullingWorkflow == MullingWorkflows.CustomMullingGrid )
 				{
 					Limitations.AddRange( this.CalcCustomInclusionLimitations() );
 				}
@@ -808,9 +808,9 @@ namespace WeltaRia
 							{
 								//User does not have permission to create a custom mulled unit.
 								Limitations l = new Limitations();
-								l.LimitationLevel = LimitationLevels.Warning;								
+								l.LimitationLevel = LimitationLevels.SoftWarning;								
                                 l.Message = Strings.YouDoNotHavePermissionToModifyThisUnit;
-								l.LimitationType = LimitationTypes.CustomMullingPermissionProhibited;
+								l.LimitationType = LimitationTypes.Mull;
 								l.ReferenceToSource=null;
 								l.DisplayInLimitationPreview = false;
 								Limitations.Add(l);
@@ -828,7 +828,7 @@ namespace WeltaRia
 					Limitations l = new Limitations();
 					l.LimitationLevel=LimitationLevels.Error;
                     l.Message = Strings.TheMullTypesForThisCustomUnitAreLocked;
-					l.LimitationType = LimitationTypes.MullLocked;
+					l.LimitationType = LimitationTypes.Mull;
 					l.ReferenceToSource=null;
 					l.DisplayInLimitationPreview = false;
 					Limitations.Add(l);
@@ -845,9 +845,9 @@ namespace WeltaRia
 					{
 						//Check to see if the user has selected mulls that do not match the config defaults
 						Limitations l = new Limitations();
-						l.LimitationLevel=LimitationLevels.Warning;
+						l.LimitationLevel=LimitationLevels.SoftWarning;
                         l.Message = string.Format( Strings.WindowsetIsNotMulledToTheRestOfTheUnits, aws.DisplayName);
-						l.LimitationType = LimitationTypes.WindowsetHasNoMullAction;
+						l.LimitationType = LimitationTypes.Mull;
 						l.ReferenceToSource = aws;
 						l.DisplayInLimitationPreview = false;
 						Limitations.Add(l);
@@ -861,12 +861,12 @@ namespace WeltaRia
 			{
 				foreach (AWindowset aws in this.WindowSets)
 				{
-					if(aws.FilterType == FilteringTypes.ProductGroup)
+					if(aws.FilterType == FilteringTypes.AvailabilityProductGroup)
 					{
 						Limitations l = new Limitations();
-						l.LimitationLevel=LimitationLevels.Warning;
+						l.LimitationLevel=LimitationLevels.SoftWarning;
 						l.Message = String.Format(Strings.WindowsetCannotBeConfiguredDueToProductGroupFiltering, aws.DisplayName);
-						l.LimitationType = LimitationTypes.ProductGroupFiltering;
+						l.LimitationType = LimitationTypes.Configuration;
 						l.ReferenceToSource = aws;
 						l.DisplayInLimitationPreview = false;
 						Limitations.Add(l);

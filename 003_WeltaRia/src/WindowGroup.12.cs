@@ -2,18 +2,8 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using ZALDETIA;
-using ZALDETIA.IStockUnitDataAccess;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Rendering;
-using ZALDETIA.CommonLibrary.AppConfig;
-using WeltaRia.Jalbelia.JalbeliaSSI;
-using WeltaRia.Jalbelia.JalbeliaSSIGUI;
-using WeltaRia.Jalbelia.JalbeliaGlassOption;
-using WeltaRia.Jalbelia.JalbeliaFrame;
-using WeltaRia.Jalbelia.JalbeliaClientStockInventory;
-using WeltaRia.WindowSetLib;
 using WeltaRia.Data;
-using WeltaRia.AppConfigSettings;
 using ZALDETIA.CommonLibrary.Quotation;
 
 namespace WeltaRia
@@ -39,7 +29,7 @@ namespace WeltaRia
             this.LineItemMasterID = snapshot.LineItemMasterID;
             this.Context = snapshot.Context;
             this.ParentConfiguratorType = snapshot.ParentConfiguratorType;
-            this.ChildLineItemMasters = snapshot.ChildLineItemMasters.SmartClone(preserveParentReference: false);
+            this.ChildLineItemMasters = snapshot.ChildLineItemMasters.SmartClone(false, false, false);
 
             // When the clone is not immediate, the configuration is loaded under the snapshot's
             // lock, so reading the DOM is serialized against other users of that lock. The
@@ -47,22 +37,22 @@ namespace WeltaRia
             if (cloningImmediately)
             {
                 LoadSerialization(
-                    unitConfigDom: snapshot.GetUnitConfigDOM(),
-                    returningUserConfigOnly: false,
-                    updatingCustomOptions: false,
-                    clientPreferences: null,
-                    inCloningMode: true);
+                    myXmlDocument: snapshot.GetUnitConfigDOM(),
+                    CheckPKUpdate: false,
+                    NewLineItemIDs: false,
+                    oPrefs: null,
+                    writeMessagesNode: false);
             }
             else
             {
                 lock (snapshot.LockObject)
                 {
                     LoadSerialization(
-                        unitConfigDom: snapshot.GetUnitConfigDOM(),
-                        returningUserConfigOnly: false,
-                        updatingCustomOptions: false,
-                        clientPreferences: null,
-                        inCloningMode: true);
+                        myXmlDocument: snapshot.GetUnitConfigDOM(),
+                        CheckPKUpdate: false,
+                        NewLineItemIDs: false,
+                        oPrefs: null,
+                        writeMessagesNode: false);
                 }
             }
         }
@@ -361,7 +351,7 @@ namespace WeltaRia
             this.m_AvailablePromotions = new ZALDETIA.CommonLibrary.PromotionList();
             m_lWarrantiesAvailable = new ZALDETIA.CommonLibrary.WarrantyList();
             this.m_ePricingVersion = ZALDETIA.CommonLibrary.PricingVersions.Unknown;
-            this.m_eCalculateStartYsVersion = WeltaRia.CalculateStartYsVersions.Unknown;
+            this.m_eCalculateStartYsVersion = WeltaRia.CalculateStartYsVersions.None;
             this.alAdditionalLines = new CommonList();
             this.m_alAdditionalLinesOriginal = new CommonList();
             this.alAdditionalLinesIDs = new ArrayList();
@@ -427,7 +417,7 @@ namespace WeltaRia
             m_bGrowSize = true;
             m_oDimensions = new DimensionList();
 
-            eTipToTipType = TipToTipTypes.Unknown;
+            eTipToTipType = TipToTipTypes.None;
             m_oTipToTipDimensions = new DimensionList();
             #endregion
             // Begin TT#3877 - Brick mould thickness shows on plan cartouches when it shouldn't.
@@ -588,7 +578,7 @@ namespace WeltaRia
                     Mull oMull = (Mull)this.DataAccess.GetWindowSetVMull(oWS.WSID);
                     this.LibraryObject.InitializeMull(oMull, this, oWS);
                     MullHelper mullHelper = new MullHelper(oMull, this, oWS);
-                    mullHelper.EnsureValid();
+                    mullHelper.EnsureValid(false);
                     oMull.StartX = oWS.StartX;
                     oMull.StartY = oWS.StartY;
                     oMull.Width = oMull.Value;
@@ -710,14 +700,14 @@ namespace WeltaRia
             {
                 if (oWS.GridPositions.InColumnZero())
                 {
-                    if (oWS.Facing != FacingTypes.None)
+                    if (oWS.Facing != FacingTypes.NotSupported)
                         oWS.Facing = FacingTypes.Exterior;
                 }
                 else
                 {
                     if (NoUnitOnRightCustom(oWS)) // Last Column
                     {
-                        if (oWS.Facing != FacingTypes.None)
+                        if (oWS.Facing != FacingTypes.NotSupported)
                             oWS.Facing = FacingTypes.Interior;
                     }
                 }
@@ -744,7 +734,7 @@ namespace WeltaRia
                             Mull oMull = (Mull)this.DataAccess.GetWindowSetHMull(oWS.WSID);
                             this.LibraryObject.InitializeMull(oMull, this, oWS);
                             MullHelper mullHelper = new MullHelper(oMull, this, oWS);
-                            mullHelper.EnsureValid();
+                            mullHelper.EnsureValid(false);
                             oMull.StartX = oWS.StartX;
                             oMull.StartY = oWS.StartY;
                             // For a horizontal bar, Value gives the thickness as Height, and the

@@ -4,8 +4,6 @@ using System.Collections.Generic;
 using System.Xml.Serialization;
 using System.Xml.Schema;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.Interface;
-using WeltaRia.DataAccessInterface;
 using ClassCommonLib = ZALDETIA.CommonLibrary;
 using ZALDETIA.PKError;
 
@@ -855,7 +853,7 @@ namespace WeltaRia
 			string SubunitDescriptorPrefix = ParentDescriptorPrefix;
 			// No name is added when the window is the only sub-unit of its type, has no sub-unit
 			// type, or is shown separately. Such windows inherit the parent's prefix unchanged.
-			if (!SingleSubunit && window.SubUnitType != SubUnitTypes.NONE && !window.SubUnitShownSeparate)
+			if (!SingleSubunit && window.SubUnitType != SubUnitTypes.None && !window.SubUnitShownSeparate)
 			{
 				SubunitDescriptorPrefix = ParentDescriptorPrefix + window.SubUnitName + " ";
 			}
@@ -896,14 +894,14 @@ namespace WeltaRia
             StopTypeEnum stop = Dimensions.GetStopType();
 
             // Fatal is the strictest value, so scanning stops as soon as it is reached.
-            if (stop == StopTypeEnum.Fatal)
+            if (stop == StopTypeEnum.HardStop)
                 return stop;
 
             foreach (AWindow w in SubUnits)
             {
                 stop = CommonFunctions.GetStricterStopType(stop, w.Dimensions.GetStopType());
 
-                if (stop == StopTypeEnum.Fatal)
+                if (stop == StopTypeEnum.HardStop)
                     return stop;
             }
 
@@ -911,7 +909,7 @@ namespace WeltaRia
             {
                 stop = CommonFunctions.GetStricterStopType(stop, ws.GetStopType());
 
-                if (stop == StopTypeEnum.Fatal)
+                if (stop == StopTypeEnum.HardStop)
                     return stop;
             }
 
@@ -922,7 +920,7 @@ namespace WeltaRia
                 {
                     stop = CommonFunctions.GetStricterStopType(stop, amwg.WrappingDLL.GetStopType());
 
-                    if (stop == StopTypeEnum.Fatal)
+                    if (stop == StopTypeEnum.HardStop)
                         return stop;
                 }
             }

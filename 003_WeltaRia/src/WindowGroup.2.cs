@@ -721,7 +721,7 @@ namespace WeltaRia
             // Under the ONCE_PER_UNIT_DURING_DRAW start-Y version, flankers are never swapped,
             // whatever the config says. Otherwise the config decides, and with no config the
             // default stays true.
-            if (CalculateStartYsVersion == CalculateStartYsVersions.ONCE_PER_UNIT_DURING_DRAW)
+            if (CalculateStartYsVersion == CalculateStartYsVersions.StartYsDoneWithDrawMeCalls)
             {
                 bSwapFlankers = false;
             }
@@ -775,7 +775,7 @@ namespace WeltaRia
                                                     {
                                                         if (ND.CurrentAnswer != null && ND.CurrentAnswer.FloatValue == a.FloatValue)
                                                         {
-                                                            d.SetCurrentAnswerAndAnsweredBy(a, AnsweredBy.PCAStatic);
+                                                            d.SetCurrentAnswerAndAnsweredBy(a, AnsweredBy.Code);
                                                             d.Value = a.FloatValue;
                                                             foundit = true;
                                                             break;
@@ -790,7 +790,7 @@ namespace WeltaRia
                                                         {
                                                             if (a.FloatValue < 0)
                                                             {
-                                                                d.SetCurrentAnswerAndAnsweredBy(a, AnsweredBy.PCAStatic);
+                                                                d.SetCurrentAnswerAndAnsweredBy(a, AnsweredBy.Code);
                                                                 d.Value = a.FloatValue;
                                                                 break;
                                                             }
@@ -802,7 +802,7 @@ namespace WeltaRia
                                                 // case.
                                                 if (ND.DisplayName == d.DisplayName && ND.MeasurementKind == MeasurementTypes.Normal)
                                                 {
-                                                    d.SetValueAndAnsweredBy(ND.Value, AnsweredBy.PCAStatic);
+                                                    d.SetValueAndAnsweredBy(ND.Value, AnsweredBy.Code);
                                                 }
                                             }
                                         }
@@ -1315,7 +1315,7 @@ namespace WeltaRia
                     && (AddPerformanceDataStatic.AddPerformanceDataObject != null))
                 {
                     AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(
-                        PriceDT, DateTime.Now, TimedInfoOperation.BOMCalculation_Single, true, ConfiguratorTypes.PK,
+                        PriceDT, DateTime.Now, TimedInfoOperation.BOMCalculation_Single, true, ConfiguratorTypes.WindowAndDoor,
 
                         //  This information isn't spot-on if GG because of multiple units..
                         //  but it is a rough estimate and we'll be able to determine.. e..g.

@@ -58,7 +58,7 @@ namespace WeltaRia
             }
             // Only a non-standard version is written, and the PK-managed flag is written only
             // alongside it.
-            if (bStock && m_eCalculateStartYsVersion != CalculateStartYsVersions.Standard)
+            if (bStock && m_eCalculateStartYsVersion != CalculateStartYsVersions.Original)
             {
                 writer.WriteStartElement("CalculateStartYsVersion");
                 writer.WriteString(((int)m_eCalculateStartYsVersion).ToString());
@@ -195,12 +195,12 @@ namespace WeltaRia
                     writer.WriteEndElement();
                 }
                 UnitConfigSerializationHelper.WriteDimensions(writer, serParams, m_oTipToTipDimensions,
-                    UnitConfigSerializationHelper.DimensionSerializationLevel.TipToTip, libraryobject);
+                    UnitConfigSerializationHelper.DimensionSerializationLevel.WindowsetTipToTip, libraryobject);
             }
             // Overall dimensions are written in every mode. Tip-to-tip dimensions are written only
             // when not hashing stock units.
             UnitConfigSerializationHelper.WriteDimensions(writer, serParams, m_oDimensions,
-                UnitConfigSerializationHelper.DimensionSerializationLevel.Overall, libraryobject);
+                UnitConfigSerializationHelper.DimensionSerializationLevel.Windowset, libraryobject);
             writer.WriteStartElement("windowsets");
             foreach (AWindowset soS in windowSets)
             {
@@ -399,7 +399,7 @@ namespace WeltaRia
             if (serializeQuestions && mg.WrappingDLL.QuestionGroups != null)
             {
                 UnitConfigSerializationHelper.WriteQuestionGroups(myXmlTextWriter, serParams,
-                    mg.WrappingDLL.QuestionGroups, UnitConfigSerializationHelper.QuestionSerializationLevel.QuestionOnly);
+                    mg.WrappingDLL.QuestionGroups, UnitConfigSerializationHelper.QuestionSerializationLevel.Window);
             }
             else
             {

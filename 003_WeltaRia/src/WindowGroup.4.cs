@@ -1,6 +1,6 @@
 namespace WeltaRia
 {
-	public class WindowGroup : AWindowGroup
+	public partial class WindowGroup : AWindowGroup
 	{
 		/// <summary>
 		/// Restores the whole group from a saved configuration and returns the collected message
@@ -147,10 +147,10 @@ namespace WeltaRia
 			{
 				// Files without this element are treated as version 1, which also means the
 				// PK-managed flag below is never read for them.
-				m_eCalculateStartYsVersion = CalculateStartYsVersions.CalculateStartYsVersion1;
+				m_eCalculateStartYsVersion = CalculateStartYsVersions.Original;
 			}
 
-			if (m_eCalculateStartYsVersion != CalculateStartYsVersions.CalculateStartYsVersion1)
+			if (m_eCalculateStartYsVersion != CalculateStartYsVersions.Original)
 			{
 				ConfigValue = xmlNode.SelectSingleNode("StartYCalculationsMullGenerationPKManaged");
 				if (ConfigValue != null)
@@ -178,13 +178,13 @@ namespace WeltaRia
 			// one window set without custom mulling means Intelligent.
 			foreach (System.Xml.XmlNode xnWindowSet in xnTempNode.ChildNodes)
 			{
-				if (m_eMullingWorkflow == MullingWorkflows.Unselected && windowSets.Count == 0)
+				if (m_eMullingWorkflow == MullingWorkflows.NotSet && windowSets.Count == 0)
 				{
 					ConfigValue = xnWindowSet.SelectSingleNode("custommulling");
 					if ((ConfigValue != null)
 						&& System.Convert.ToBoolean(GetAttrValue(ConfigValue, (int)DBAttributeIndexer.Value)))
 					{
-						m_eMullingWorkflow = MullingWorkflows.Custom;
+						m_eMullingWorkflow = MullingWorkflows.CustomMullingGrid;
 					}
 					else if (xnTempNode.ChildNodes.Count > 1)
 					{
@@ -204,7 +204,7 @@ namespace WeltaRia
 				AWindowset aws;
 				if (iWSID > -1)
 				{
-					aws = odataaccess.GetWindowSet(iWSID, true);
+					aws = (AWindowset)odataaccess.GetWindowSet(iWSID, true);
 					if (aws == null)
 					{
 						// A saved product that is missing from the database aborts the whole load
@@ -440,7 +440,7 @@ namespace WeltaRia
 							string qname = m.MullOrientation == MullOrientations.Horizontal ? ParadigmPlusAppConfig.MullHeightQuestionName : ParadigmPlusAppConfig.MullWidthQuestionName;
 							err.ErrorMessage = System.String.Format(WeltaRia.WindowClassLibraryResources.Strings.AnswerHasBeenRemoved, tempAnswername, qname);
 							err.ObjectName = tempAnswername;
-							err.PKConversionError = PKConversionErrorsType.InvalidAnswer;
+							err.PKConversionError = PKConversionErrorsType.QuestionAnswer;
 							err.PKConversionErrorLevel = PKConversionErrorLevels.RemovedAnswer;
 							newConversionErrors.Add(err);
 						}
@@ -531,7 +531,7 @@ namespace WeltaRia
 
 						// A simple mull has no options or answer, so anything loaded earlier is
 						// cleared and the mull is marked as custom.
-						if (m.MullType != MullTypes.Simple)
+						if (m.MullType != MullTypes.FactoryMull)
 						{
 							ChildWindows = xnMull.SelectSingleNode("selectedmulloption");
 							if (ChildWindows != null)
@@ -556,7 +556,7 @@ namespace WeltaRia
 									PKConversionErrors err = new PKConversionErrors();
 									err.ErrorMessage = System.String.Format(WeltaRia.WindowClassLibraryResources.Strings.AnswerHasBeenRemoved, description, ParadigmPlusAppConfig.MullOptionQuestionName);
 									err.ObjectName = description;
-									err.PKConversionError = PKConversionErrorsType.InvalidAnswer;
+									err.PKConversionError = PKConversionErrorsType.QuestionAnswer;
 									err.PKConversionErrorLevel = PKConversionErrorLevels.RemovedAnswer;
 									newConversionErrors.Add(err);
 								}
@@ -942,7 +942,7 @@ namespace WeltaRia
 										PKConversionErrors err = new PKConversionErrors();
 										err.ErrorMessage = System.String.Format(WeltaRia.WindowClassLibraryResources.Strings.NoDefaultAnswerForQuestion, Dimname);
 										err.ObjectName = tempAnswername;
-										err.PKConversionError = PKConversionErrorsType.InvalidDefault;
+										err.PKConversionError = PKConversionErrorsType.QuestionAnswer;
 										err.PKConversionErrorLevel = PKConversionErrorLevels.NoDefaultAnswer;
 										newConversionErrors.Add(err);
 									}
@@ -951,7 +951,7 @@ namespace WeltaRia
 										PKConversionErrors err = new PKConversionErrors();
 										err.ErrorMessage = System.String.Format(WeltaRia.WindowClassLibraryResources.Strings.AnswerHasBeenRemoved, tempAnswername, Dimname);
 										err.ObjectName = tempAnswername;
-										err.PKConversionError = PKConversionErrorsType.InvalidDefault;
+										err.PKConversionError = PKConversionErrorsType.QuestionAnswer;
 										err.PKConversionErrorLevel = PKConversionErrorLevels.RemovedAnswer;
 										newConversionErrors.Add(err);
 									}
@@ -1067,7 +1067,7 @@ namespace WeltaRia
 									PKConversionErrors err = new PKConversionErrors();
 									err.ErrorMessage = System.String.Format(WeltaRia.WindowClassLibraryResources.Strings.NoDefaultAnswerForQuestion, d.BackendName);
 									err.ObjectName = tempAnswername;
-									err.PKConversionError = PKConversionErrorsType.InvalidDefault;
+									err.PKConversionError = PKConversionErrorsType.QuestionAnswer;
 									err.PKConversionErrorLevel = PKConversionErrorLevels.NoDefaultAnswer;
 									newConversionErrors.Add(err);
 								}

@@ -566,7 +566,7 @@ namespace WeltaRia
                     mull.MullValueAnsweredBy = AnsweredBy.None;
                     // Standard and Sash types reset a value outside the new min/max range to the
                     // minimum. Other types keep the value they had.
-                    if (mull.MullType == MullTypes.Standard || mull.MullType == MullTypes.Sash)
+                    if (mull.MullType == MullTypes.FactoryMull || mull.MullType == MullTypes.Sash)
                     {
                         if (mull.Value > mull.MaxValue || mull.Value < mull.MinValue)
                             mull.Value = mull.MinValue;
@@ -631,7 +631,7 @@ namespace WeltaRia
 
             CalculateStartYsVersions eCalculateStartYsVersion = m_eCalculateStartYsVersion;
             // Custom mulling isn't currently support by version 1, so just use the original if there's custom mulling
-            if (CalculateStartYsVersions.Version1 == eCalculateStartYsVersion && HasCustomMullUnits() && windowSets.Count > 0 && windowSets[0].GridPositions.Count != 0)
+            if (CalculateStartYsVersions.Original == eCalculateStartYsVersion && HasCustomMullUnits() && windowSets.Count > 0 && windowSets[0].GridPositions.Count != 0)
             {
                 // New Window Groups have a null PreviousBox, so we need to use the original                
                 // OR there's a window or mull without a size so we can't draw the unit
@@ -774,7 +774,7 @@ namespace WeltaRia
                             if (bResizeMulls)
                                 foreach (Mull ml in ws.RightMulls)
                                 {
-                                    if (!(ml.IsCustom && ml.AnsweredBy == AnsweredBy.CustomUnitInclusion)) // 120536 Don't push on custom mulls that were added due to custom wrapping
+                                    if (!(ml.IsCustom && ml.AnsweredBy == AnsweredBy.Code)) // 120536 Don't push on custom mulls that were added due to custom wrapping
                                         // If the Mull IsCustom and is due to inclusion, then skip it since it had been aligned with the windowsets
                                         PushStartX(ml, ws.EndX, new MulledList(), new MullList());
                                 }
@@ -796,7 +796,7 @@ namespace WeltaRia
                             if (bResizeMulls)
                                 foreach (Mull ml in ws.TopMulls)
                                 {
-                                    if (!(ml.IsCustom && ml.AnsweredBy == AnsweredBy.CustomUnitInclusion)) // 120536 Don't push on custom mulls that were added due to custom wrapping
+                                    if (!(ml.IsCustom && ml.AnsweredBy == AnsweredBy.Code)) // 120536 Don't push on custom mulls that were added due to custom wrapping
                                         // If the Mull IsCustom and is due to inclusion, then skip it since it had been aligned with the windowsets
                                         PushStartY(ml, ws.EndY, new MulledList(), new MullList());
                                 }

@@ -1,6 +1,5 @@
 using System;
 using WeltaRia.Data;
-using ZALDETIA.Services;
 using System.Collections;
 using System.Collections.Generic;
 
@@ -965,7 +964,7 @@ namespace WeltaRia
             // Grouped positions sort by grid row and column; otherwise the comparer orders by
             // position. In both cases the mulls are sorted last, because SortMulls follows the
             // order of the windowsets and windows already sorted.
-            if (m_eCalculateStartYsVersion == CalculateStartYsVersions.GROUPEDPOSITIONS)
+            if (m_eCalculateStartYsVersion == CalculateStartYsVersions.GroupedPositions)
             {
                 foreach (AMullWindowGroup amg in mullwindowgroup)
                 {

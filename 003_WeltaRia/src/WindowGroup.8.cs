@@ -1,10 +1,6 @@
-using ZALDETIA.BusinessLogicLayer;
 using WeltaRia.Data;
-using WeltaRiaData.SqlServer;
-using ZALDETIA.WebServiceLayer;
 using System;
 using System.Collections;
-using ZALDETIA.TraceTools;
 
 namespace WeltaRia
 {
@@ -121,7 +117,7 @@ namespace WeltaRia
          if (!IsWindowsetMull)//Bottom Mull
          {
             if (
-               ((w.BottomMull != null) && (w.BottomMull.MullType == MullTypes.Straight || w.BottomMull.MullType == MullTypes.Blank)) ||
+               ((w.BottomMull != null) && (w.BottomMull.MullType == MullTypes.FactoryMull || w.BottomMull.MullType == MullTypes.None)) ||
                ((w.BottomMull != null) && (w.BottomMull.MullType == MullTypes.Wrap && !LookAtWrapUnitSeparately))
                )
             {
@@ -146,7 +142,7 @@ namespace WeltaRia
          if (!IsWindowsetMull)//Top Mull
          {
             if (
-            ((w.TopMull != null) && (w.TopMull.MullType == MullTypes.Straight || w.TopMull.MullType == MullTypes.Blank)) ||
+            ((w.TopMull != null) && (w.TopMull.MullType == MullTypes.FactoryMull || w.TopMull.MullType == MullTypes.None)) ||
             ((w.TopMull != null) && (w.TopMull.MullType == MullTypes.Wrap && !LookAtWrapUnitSeparately))
               )
             {
@@ -553,7 +549,7 @@ namespace WeltaRia
          {//This destroys left & right mulls of type particle, diagonal, or image ...
             if (CheckType && w != null)
             {
-               if ((m.MullType == MullTypes.Straight || m.MullType == MullTypes.Blank || (m.MullType == MullTypes.Wrap && !LookAtWrapUnitSeparately))
+               if ((m.MullType == MullTypes.FactoryMull || m.MullType == MullTypes.None || (m.MullType == MullTypes.Wrap && !LookAtWrapUnitSeparately))
                   && (!w.WrapUnitSeparately || !LookAtWrapUnitSeparately))
                {
                   mg.Mulls.Add(m);

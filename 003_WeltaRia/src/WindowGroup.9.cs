@@ -2,7 +2,6 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using WeltaRia.Data;
-using Common.Interface;
 using System.Linq;
 
 namespace WeltaRia
@@ -145,7 +144,7 @@ namespace WeltaRia
 
             // Custom mull units and any non-legacy start-Y calculation use their own grouping. The
             // loop below applies only to the legacy layout.
-            if (HasCustomMullUnits() || CalculateStartYsVersion != CalculateStartYsVersions.Legacy)
+            if (HasCustomMullUnits() || CalculateStartYsVersion != CalculateStartYsVersions.Original)
             {
                 GenerateMullWindowGroupsCustom(LookAtWrapUnitSeparately);
             }

@@ -1,26 +1,10 @@
 namespace WeltaRia
 {
     using ZALDETIA.CommonLibrary;
-    using ZALDETIA.CommonLibrary.Class;
-    using ZALDETIA.CommonLibrary.FileIOs.PostProcess;
     using ZALDETIA.CommonLibrary.NameValue;
     using ZALDETIA.CommonLibrary.Quotation;
-    using Paradigm6;
-    using Paradigm6.Requests;
     using DorroTo.RenderControl.Primes;
     using WeltaRia.Data;
-    using WeltaRiaCommonDomainModel;
-    using WeltaRiaLineItemMasters;
-    using WeltaRiaLineItemMasters.Configurators;
-    using WeltaRiaLineItemMasters.Configurators.PKDeclarations;
-    using WeltaRiaLineItemMasters.Configurators.PKDeclarations.Observers;
-    using WeltaRiaLineItemMasters.Configurators.PostProcess;
-    using WeltaRiaWindowsClassLib;
-    using WeltaRiaWindowsClassLib.BrokenOutDescriptions;
-    using WeltaRiaWindowsClassLib.DimensionInfo;
-    using WeltaRiaWindowsClassLib.preflight;
-    using ZALDETIA.PricingMapper;
-    using ZALDETIA.PricingMapper.Managers;
     using System;
     using System.Collections;
     using System.Collections.Generic;
@@ -594,7 +578,7 @@ namespace WeltaRia
             // In this workflow stacking follows list order, so the lower section is simply the
             // previous one; the first section (index 0) or one not in the list (index -1) has
             // nothing below it.
-            if (this.MullingWorkflow == MullingWorkflows.ProductWorkflow_1_NoStartYC)
+            if (this.MullingWorkflow == MullingWorkflows.AddSideBySide)
             {
                 int iIndex = this.WindowSets.IndexOf(UpperWS);
                 if (iIndex <= 0) return null;
@@ -764,9 +748,9 @@ namespace WeltaRia
                                 else if (dHeight != (win.TopMull.StartY + win.TopMull.Height))
                                 {
                                     Limitations l = new Limitations();
-                                    l.LimitationLevel = LimitationLevels.LimitationPreventsIO;
+                                    l.LimitationLevel = LimitationLevels.CannotBuild;
                                     l.Message = WindowClassLibraryResources.Strings.ErrorThisHorizontalMullDoesNotLineUpWithTheMullsNextToIt;
-                                    l.LimitationType = LimitationTypes.Mulling;
+                                    l.LimitationType = LimitationTypes.Mull;
                                     l.ReferenceToSource = win.TopMull;
                                     l.DisplayInLimitationPreview = false;
                                     alLimitations.Add(l);
@@ -803,11 +787,11 @@ namespace WeltaRia
                         if (!alAllowableStacks.Contains(this.windowSets[i + 1].WSID))
                         {
                             WeltaRia.Limitations l = new WeltaRia.Limitations();
-                            l.LimitationLevel = WeltaRia.LimitationLevels.LimitationPreventsIO;
+                            l.LimitationLevel = WeltaRia.LimitationLevels.CannotBuild;
                             l.Message = string.Format(WindowClassLibraryResources.Strings.AWindowsetCannotStackedOnaWindowset,
                                 this.windowSets[i + 1].DisplayName,
                                 this.windowSets[i].DisplayName);
-                            l.LimitationType = WeltaRia.LimitationTypes.Stacking;
+                            l.LimitationType = WeltaRia.LimitationTypes.Stack;
                             l.ReferenceToSource = this.windowSets[i + 1];
                             l.DisplayInLimitationPreview = false;
                             alLimitations.Add(l);
@@ -858,7 +842,7 @@ namespace WeltaRia
                     System.Collections.Generic.List<int> allowableStacks;
                     if (!rightIncludeMap.TryGetValue(oWS.WSID, out allowableStacks))
                     {
-                        var filter = new StackingInclusionFilter(oWS.WSID, MullingSides.StackingRight);
+                        var filter = new StackingInclusionFilter(oWS.WSID, MullingSides.Right);
                         allowableStacks = DataAccess.GetIncludes(new StackingInclusionFilterList(filter));
                         rightIncludeMap.Add(oWS.WSID, allowableStacks);
                     }
@@ -866,17 +850,17 @@ namespace WeltaRia
                     {
                         // When SkipAlignedWithMulls is true, standard mulls are exempt and only
                         // the other mull types are checked against the include list.
-                        if (!SkipAlignedWithMulls || oMull.MullType != MullTypes.MULLTYPE_0_STANDARD)
+                        if (!SkipAlignedWithMulls || oMull.MullType != MullTypes.FactoryMull)
                         {
                             foreach (AWindowset aWS in oMull.RightWindowSets)
                             {
                                 if (!allowableStacks.Contains(aWS.WSID))
                                 {
                                     Limitations lim = new Limitations();
-                                    lim.LimitationLevel = LimitationLevels.LimitationPreventsIO;
+                                    lim.LimitationLevel = LimitationLevels.CannotBuild;
                                     lim.Message = String.Format(WindowClassLibraryResources.Strings.AWindowsetCannotMullToTheRightOfaWindowset,
                                         aWS.Name, oWS.Name);
-                                    lim.LimitationType = LimitationTypes.Stacking;
+                                    lim.LimitationType = LimitationTypes.Stack;
                                     lim.ReferenceToSource = aWS;
                                     lim.DisplayInLimitationPreview = false;
                                     myList.Add(lim);
@@ -893,23 +877,23 @@ namespace WeltaRia
                     System.Collections.Generic.List<int> allowableStacks;
                     if (!bottomIncludeMap.TryGetValue(oWS.WSID, out allowableStacks))
                     {
-                        var filter = new StackingInclusionFilter(oWS.WSID, MullingSides.StackingTop);
+                        var filter = new StackingInclusionFilter(oWS.WSID, MullingSides.Top);
                         allowableStacks = DataAccess.GetIncludes(new StackingInclusionFilterList(filter));
                         bottomIncludeMap.Add(oWS.WSID, allowableStacks);
                     }
                     foreach (Mull oMull in topMulls)
                     {
-                        if (!SkipAlignedWithMulls || oMull.MullType != MullTypes.MULLTYPE_0_STANDARD)
+                        if (!SkipAlignedWithMulls || oMull.MullType != MullTypes.FactoryMull)
                         {
                             foreach (AWindowset aWS in oMull.TopWindowSets)
                             {
                                 if (!allowableStacks.Contains(aWS.WSID))
                                 {
                                     Limitations lim = new Limitations();
-                                    lim.LimitationLevel = LimitationLevels.LimitationPreventsIO;
+                                    lim.LimitationLevel = LimitationLevels.CannotBuild;
                                     lim.Message = String.Format(WindowClassLibraryResources.Strings.AWindowsetCannotMullAboveaWindowset,
                                         aWS.Name, oWS.Name);
-                                    lim.LimitationType = LimitationTypes.Stacking;
+                                    lim.LimitationType = LimitationTypes.Stack;
                                     lim.ReferenceToSource = aWS;
                                     lim.DisplayInLimitationPreview = false;
                                     myList.Add(lim);
@@ -1168,7 +1152,7 @@ namespace WeltaRia
             // current rotation. The change then recurses into every child group.
             oMWG.CommonDLL.RotationAngle = this.RotationAngle;
 
-            if (DrawingParameterType == DrawType.NullDrawingParameter)
+            if (DrawingParameterType == DrawType.Default)
             {
                 oMWG.CommonDLL.DrawMe();
                 oMWG.WrappingDLL.DrawMe();
@@ -1301,11 +1285,11 @@ namespace WeltaRia
             {
                 this.odataaccess = value;
                 // Temporary bug fix until we can pass the Sunroom workflow info all the way through the system.
-                if (this.MullingWorkflow == MullingWorkflows.ProductWorkflow_0_StartYC 
+                if (this.MullingWorkflow == MullingWorkflows.StandardStacking 
                     && odataaccess != null
                     && odataaccess.InSunRoomConfigurator)
                 {
-                    this.MullingWorkflow = MullingWorkflows.SUNROOM_COM_MULL_WORKFLOW_4;
+                    this.MullingWorkflow = MullingWorkflows.SunRoom;
                 }
                 //if the grille engine isn't possibly set yet, attempt to set it once
                 if (this.grilleengine == null && this.odataaccess != null)

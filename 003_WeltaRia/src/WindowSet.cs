@@ -108,12 +108,12 @@ namespace WeltaRia
 
 		private MullList hmullscustom;
 
-		private TipToTipTypes eTipToTipType = TipToTipTypes.Unknown;
+		private TipToTipTypes eTipToTipType = TipToTipTypes.None;
 
-		private ProductTypes m_iProductType = ProductTypes.Unknown;
-		private ProductTypes m_iBaseProductType = ProductTypes.Unknown;
-		private ProductConfigurations m_iProductConfiguration = ProductConfigurations.Unknown;
-		private WindowTypes m_iShape = WindowTypes.Unknown;
+		private ProductTypes m_iProductType = ProductTypes.NotSpecified;
+		private ProductTypes m_iBaseProductType = ProductTypes.NotSpecified;
+		private ProductConfigurations m_iProductConfiguration = ProductConfigurations.NotSpecified;
+		private WindowTypes m_iShape = WindowTypes.NotSet;
 
 		private string m_sProductTypeOverridden = null;
 		private string m_sBaseProductTypeOverridden = null;
@@ -127,7 +127,7 @@ namespace WeltaRia
 
 		
 
-		private WindowObjectTypes m_iObjectType = WindowObjectTypes.Unknown;
+		private WindowObjectTypes m_iObjectType = WindowObjectTypes.Normal;
 
 		private QuestionList layoutQuestions;
         private UpdateLayoutQuestionList m_updateLayoutQuestionList;
@@ -232,7 +232,7 @@ namespace WeltaRia
  		public Windowset()
 			: base()
 		{
-			facing = FacingTypes.Unknown;
+			facing = FacingTypes.NotSupported;
 
             oXOffSetRef = null;
 			bXOffSetOverRide = false;
@@ -260,24 +260,24 @@ namespace WeltaRia
 			stackingconnectionpoints = new PointList();
 			trackChangeOrigDimensions = new System.Collections.ArrayList();
 
-			stacktype = StackingTypes.None;
+			stacktype = StackingTypes.NotSet;
 
 			commonQuestions = new QuestionGroupList();
 			commonDimensions = new DimensionList();
 			commonGrilleApps = new GrilleAppList();
 			commonGrillePatterns = new GrillePatternList();
-			eTipToTipType = TipToTipTypes.Unknown;
+			eTipToTipType = TipToTipTypes.None;
 
-			m_iProductType = ProductTypes.Unknown;
-			m_iBaseProductType = ProductTypes.Unknown;
-			m_iProductConfiguration = ProductConfigurations.Unknown;
-			m_iShape = WindowTypes.Unknown;
+			m_iProductType = ProductTypes.NotSpecified;
+			m_iBaseProductType = ProductTypes.NotSpecified;
+			m_iProductConfiguration = ProductConfigurations.NotSpecified;
+			m_iShape = WindowTypes.NotSet;
 
 			m_iSeriesID = 0;
 			m_sSeriesName = String.Empty;
 			m_sShortDescription = String.Empty;
 
-			m_iObjectType = WindowObjectTypes.Unknown;
+			m_iObjectType = WindowObjectTypes.Normal;
 
 			bAutoCalculateWindowStartY = true;
 			bTipToTipVisible = true;
@@ -327,8 +327,8 @@ namespace WeltaRia
 			this.AllowUserDelete = true;
 			this.HardCodeFacingVisible = true;
 
-			this.FacingAnsweredBy = AnsweredBy.NotAnAnswerableQuestion;
-            this.SourceAssessment = TQWinAssessmentTypes.Unknown;
+			this.FacingAnsweredBy = AnsweredBy.None;
+            this.SourceAssessment = TQWinAssessmentTypes.None;
 		}
 
 		/// <summary>
@@ -1512,7 +1512,7 @@ namespace WeltaRia
 
 			m_sShortDescription += " " + m_iShape.ToString();
 
-			if (m_iProductConfiguration != ProductConfigurations.Unknown)
+			if (m_iProductConfiguration != ProductConfigurations.NotSpecified)
 				m_sShortDescription += " " + m_iProductConfiguration.ToString();
 		}
 		#endregion CreateShortDescription

@@ -8,8 +8,6 @@ using ZALDETIA.CommonLibrary.Preferences;
 using System.Xml;
 using System.Globalization;
 using TraceTool;
-using ZALDETIA.DataAccessInterface;
-using ZALDETIA.Common.StockUnit;
 
 namespace WeltaRia
 {
@@ -525,8 +523,8 @@ namespace WeltaRia
                                     PKConversionErrors curerr = new PKConversionErrors();
                                     curerr.ErrorMessage = string.Format(WeltaRia.WindowClassLibraryResources.Strings.NoDefaultAnswerForQuestion, questionname);
                                     curerr.ObjectName = answername;
-                                    curerr.PKConversionError = PKConversionErrorsType.DIMENSION;
-                                    curerr.PKConversionErrorLevel = PKConversionErrorLevels.WARNING;
+                                    curerr.PKConversionError = PKConversionErrorsType.Dimension;
+                                    curerr.PKConversionErrorLevel = PKConversionErrorLevels.Warning;
                                     serializationErrors.Add(curerr);
                                 }
                                 else
@@ -534,8 +532,8 @@ namespace WeltaRia
                                     PKConversionErrors curerr = new PKConversionErrors();
                                     curerr.ErrorMessage = string.Format(WeltaRia.WindowClassLibraryResources.Strings.AnswerHasBeenRemoved, answername, questionname);
                                     curerr.ObjectName = answername;
-                                    curerr.PKConversionError = PKConversionErrorsType.DIMENSION;
-                                    curerr.PKConversionErrorLevel = PKConversionErrorLevels.INFORMATION;
+                                    curerr.PKConversionError = PKConversionErrorsType.Dimension;
+                                    curerr.PKConversionErrorLevel = PKConversionErrorLevels.Information;
                                     serializationErrors.Add(curerr);
                                 }
                             }
@@ -547,7 +545,7 @@ namespace WeltaRia
                         node = curchildnode.SelectSingleNode("edivalue");
                         if (node != null)
                         {
-                            if (curdimension.QuestionType == QuestionTypes.OPTION_LIST)
+                            if (curdimension.QuestionType == QuestionTypes.MultiChoiceNumeric)
                             {
                                 string EDIName = GetAttrValue(node);
                                 Answer EDIAnswer = curdimension.Answers[EDIName];
@@ -563,8 +561,8 @@ namespace WeltaRia
                                     // while the saved-answer messages above use the display name.
                                     curerr.ErrorMessage = string.Format(WeltaRia.WindowClassLibraryResources.Strings.NoDefaultAnswerForQuestion, questionBackendName);
                                     curerr.ObjectName = EDIName;
-                                    curerr.PKConversionError = PKConversionErrorsType.DIMENSION;
-                                    curerr.PKConversionErrorLevel = PKConversionErrorLevels.WARNING;
+                                    curerr.PKConversionError = PKConversionErrorsType.Dimension;
+                                    curerr.PKConversionErrorLevel = PKConversionErrorLevels.Warning;
                                     serializationErrors.Add(curerr);
                                 }
                                 else
@@ -572,8 +570,8 @@ namespace WeltaRia
                                     PKConversionErrors curerr = new PKConversionErrors();
                                     curerr.ErrorMessage = string.Format(WeltaRia.WindowClassLibraryResources.Strings.AnswerHasBeenRemoved, EDIName, questionBackendName);
                                     curerr.ObjectName = EDIName;
-                                    curerr.PKConversionError = PKConversionErrorsType.DIMENSION;
-                                    curerr.PKConversionErrorLevel = PKConversionErrorLevels.INFORMATION;
+                                    curerr.PKConversionError = PKConversionErrorsType.Dimension;
+                                    curerr.PKConversionErrorLevel = PKConversionErrorLevels.Information;
                                     serializationErrors.Add(curerr);
                                 }
                             }
@@ -636,8 +634,8 @@ namespace WeltaRia
                         PKConversionErrors curerr = new PKConversionErrors();
                         curerr.ErrorMessage = string.Format(WeltaRia.WindowClassLibraryResources.Strings.QuestionHasBeenRemoved, questionname);
                         curerr.ObjectName = questionname;
-                        curerr.PKConversionError = PKConversionErrorsType.QUESTION_REMOVED;
-                        curerr.PKConversionErrorLevel = PKConversionErrorLevels.INFORMATION;
+                        curerr.PKConversionError = PKConversionErrorsType.QuestionRemoved;
+                        curerr.PKConversionErrorLevel = PKConversionErrorLevels.Information;
                         serializationErrors.Add(curerr);
                     }
                 }
@@ -669,8 +667,8 @@ namespace WeltaRia
                         PKConversionErrors curerr = new PKConversionErrors();
                         curerr.ErrorMessage = string.Format(WeltaRia.WindowClassLibraryResources.Strings.QuestionHasBeenAdded, curDimInLibrary.DisplayName);
                         curerr.ObjectName = curDimInLibrary.DisplayName;
-                        curerr.PKConversionError = PKConversionErrorsType.QUESTION_ADDED;
-                        curerr.PKConversionErrorLevel = PKConversionErrorLevels.INFORMATION;
+                        curerr.PKConversionError = PKConversionErrorsType.QuestionAdded;
+                        curerr.PKConversionErrorLevel = PKConversionErrorLevels.Information;
                         serializationErrors.Add(curerr);
                     }
 
@@ -774,8 +772,8 @@ namespace WeltaRia
                                     PKConversionErrors curerr = new PKConversionErrors();
                                     curerr.ErrorMessage = string.Format(WeltaRia.WindowClassLibraryResources.Strings.NoDefaultAnswerForQuestion, curtemplate.BackendName);
                                     curerr.ObjectName = answername;
-                                    curerr.PKConversionError = PKConversionErrorsType.DIMENSION;
-                                    curerr.PKConversionErrorLevel = PKConversionErrorLevels.WARNING;
+                                    curerr.PKConversionError = PKConversionErrorsType.Dimension;
+                                    curerr.PKConversionErrorLevel = PKConversionErrorLevels.Warning;
                                     serializationErrors.Add(curerr);
                                 }
                             }
@@ -815,7 +813,7 @@ namespace WeltaRia
                 if (NumberWide > 1)
                 {
                     //Super fast because it's already populated
-                    mulls = odataaccess.GetWindowSetVMulls(this.WSID, this.NumberWide, this.NumberHigh);
+                    mulls = (MullList)odataaccess.GetWindowSetVMulls(this.WSID, this.NumberWide, this.NumberHigh);
                 }
             }
 
@@ -847,12 +845,12 @@ namespace WeltaRia
                             //Really fast because it's already populated
                             case MullOrientations.Vertical:
                                 {
-                                    newmull = odataaccess.GetWindowSetVMull(WSID);
+                                    newmull = (Mull)odataaccess.GetWindowSetVMull(WSID);
                                     break;
                                 }
                             case MullOrientations.Horizontal:
                                 {
-                                    newmull = odataaccess.GetWindowSetHMull(WSID);
+                                    newmull = (Mull)odataaccess.GetWindowSetHMull(WSID);
                                     break;
                                 }
                             default:
@@ -961,8 +959,8 @@ namespace WeltaRia
                             string stackingQuestionText = (newmull.MullOrientation == MullOrientations.Horizontal) ? ParadigmPlusAppConfig.MullHeightQuestionName : ParadigmPlusAppConfig.MullWidthQuestionName;
                             curerr.ErrorMessage = string.Format(WeltaRia.WindowClassLibraryResources.Strings.AnswerHasBeenRemoved, answername, stackingQuestionText);
                             curerr.ObjectName = answername;
-                            curerr.PKConversionError = PKConversionErrorsType.MULL;
-                            curerr.PKConversionErrorLevel = PKConversionErrorLevels.INFORMATION;
+                            curerr.PKConversionError = PKConversionErrorsType.Mull;
+                            curerr.PKConversionErrorLevel = PKConversionErrorLevels.Information;
                             serializationErrors.Add(curerr);
                         }
                     }
@@ -1041,7 +1039,7 @@ namespace WeltaRia
                         // The selected option is read last because the option list depends on the
                         // custom answer and mull type set above. If the saved option is gone, the
                         // first option is used when one exists.
-                        if (newmull.MullType != MullTypes.STRUCTURAL)
+                        if (newmull.MullType != MullTypes.Structural)
                         {
                             node = curchildnode.SelectSingleNode("selectedmulloption");
                             if (node != null)
@@ -1072,8 +1070,8 @@ namespace WeltaRia
                                     PKConversionErrors curerr = new PKConversionErrors();
                                     curerr.ErrorMessage = string.Format(WeltaRia.WindowClassLibraryResources.Strings.AnswerHasBeenRemoved, mulloptionquestionname, ParadigmPlusAppConfig.MullOptionQuestionName);
                                     curerr.ObjectName = mulloptionquestionname;
-                                    curerr.PKConversionError = PKConversionErrorsType.MULL;
-                                    curerr.PKConversionErrorLevel = PKConversionErrorLevels.INFORMATION;
+                                    curerr.PKConversionError = PKConversionErrorsType.Mull;
+                                    curerr.PKConversionErrorLevel = PKConversionErrorLevels.Information;
                                     serializationErrors.Add(curerr);
                                 }
                                 if (newmull.SelectedMullOption == null && newmull.MullOptions.Count > 0)

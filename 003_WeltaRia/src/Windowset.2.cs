@@ -87,7 +87,7 @@ namespace WeltaRia
                 this.FillWindowsWrap();
                 if (this.oParentWindowGroup != null)
                 {
-                    oParentWindowGroup.CalcMullWindowGroups();
+                    oParentWindowGroup.CalcMullWindowGroups(true);
                 }
             }
             WindowClassLibTraceHelper.EndDebugTrace(this);
@@ -155,7 +155,7 @@ namespace WeltaRia
                 this.FillWindowsWrap();
                 if (this.oParentWindowGroup != null)
                 {
-                    oParentWindowGroup.CalcMullWindowGroups();
+                    oParentWindowGroup.CalcMullWindowGroups(true);
                 }
             }
             WindowClassLibTraceHelper.EndDebugTrace(this);
@@ -191,7 +191,7 @@ namespace WeltaRia
                                 // For a list joint, the current value must match a visible answer
                                 // of the new type. If no answer matches, the first answer is used.
                                 // If the list is empty, the answer is left unchanged.
-                                if (oMull.QuestionType == MullQuestionTypes.List)
+                                if (oMull.QuestionType == MullQuestionTypes.MultiChoiceNumeric)
                                 {
                                     // question list type, verify we can change the type
                                     bool bFoundAnswer = false;
@@ -242,7 +242,7 @@ namespace WeltaRia
             FillWindowsWrap();
             if (this.oParentWindowGroup != null)
             {
-                oParentWindowGroup.CalcMullWindowGroups();
+                oParentWindowGroup.CalcMullWindowGroups(true);
             }
             WindowClassLibTraceHelper.EndDebugTrace(this);
         }
@@ -295,7 +295,7 @@ namespace WeltaRia
                         case (MullTypes.PostMull):
                         case (MullTypes.PreMull):
                             {
-                                if (oMull.QuestionType == MullQuestionTypes.List)
+                                if (oMull.QuestionType == MullQuestionTypes.MultiChoiceNumeric)
                                 {
                                     // question list type, verify we can change the type
                                     bool bFoundAnswer = false;
@@ -408,7 +408,7 @@ namespace WeltaRia
             FillWindowsWrap();
             if (this.oParentWindowGroup != null)
             {
-                oParentWindowGroup.CalcMullWindowGroups();
+                oParentWindowGroup.CalcMullWindowGroups(true);
             }
             WindowClassLibTraceHelper.EndDebugTrace(this);
         }

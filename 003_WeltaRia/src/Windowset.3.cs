@@ -37,7 +37,7 @@ public partial class Windowset : AWindowset
 		// structure stays the same in both modes.
 		if (!forHashCode)
 		{
-			myXmlTextWriter.WriteAttributeString("Value", base.ID.ToString());
+			myXmlTextWriter.WriteAttributeString("Value", ID.ToString());
 		}
 		myXmlTextWriter.WriteEndElement();
 		if (!forHashCode && include)
@@ -55,13 +55,13 @@ public partial class Windowset : AWindowset
 				myXmlTextWriter.WriteEndElement();
 			}
 			myXmlTextWriter.WriteStartElement("wsname");
-			myXmlTextWriter.WriteAttributeString("Value", base.Name.ToString());
+			myXmlTextWriter.WriteAttributeString("Value", Name.ToString());
 			myXmlTextWriter.WriteEndElement();
 			myXmlTextWriter.WriteStartElement("wsdisplayname");
-			myXmlTextWriter.WriteAttributeString("Value", base.DisplayName.ToString());
+			myXmlTextWriter.WriteAttributeString("Value", DisplayName.ToString());
 			myXmlTextWriter.WriteEndElement();
 			myXmlTextWriter.WriteStartElement("seriesname");
-			myXmlTextWriter.WriteAttributeString("Value", base.SeriesName.ToString());
+			myXmlTextWriter.WriteAttributeString("Value", SeriesName.ToString());
 			myXmlTextWriter.WriteEndElement();
 		}
 		if (m_iTreeID != -1 && include)
@@ -163,7 +163,7 @@ public partial class Windowset : AWindowset
 				myXmlTextWriter.WriteAttributeString("Value", TipToTipVisible.ToString());
 				myXmlTextWriter.WriteEndElement();
 			}
-			if (eTipToTipType != TipToTipTypes.NoneSelected)
+			if (eTipToTipType != TipToTipTypes.None)
 			{
 				myXmlTextWriter.WriteStartElement("tiptotiptype");
 				myXmlTextWriter.WriteAttributeString("Value", Convert.ToInt32(eTipToTipType).ToString());
@@ -253,7 +253,7 @@ public partial class Windowset : AWindowset
 		myXmlTextWriter.WriteStartElement("facing");
 		myXmlTextWriter.WriteAttributeString("Value", Convert.ToString((int)facing));
 		myXmlTextWriter.WriteEndElement();
-		if (FacingAnsweredBy != AnsweredBy.DefaultValue)
+		if (FacingAnsweredBy != AnsweredBy.Default)
 		{
 			myXmlTextWriter.WriteStartElement("facingansweredby");
 			myXmlTextWriter.WriteAttributeString("Value", Convert.ToString((int)FacingAnsweredBy));
@@ -333,10 +333,10 @@ public partial class Windowset : AWindowset
 			myXmlTextWriter.WriteAttributeString("Value", serParams.FloatToString(StartX));
 			myXmlTextWriter.WriteEndElement();
 		}
-		if (include && !string.IsNullOrEmpty(base.VisualIndicator))
+		if (include && !string.IsNullOrEmpty(VisualIndicator))
 		{
 			myXmlTextWriter.WriteStartElement("visualindicator");
-			myXmlTextWriter.WriteAttributeString("Value", base.VisualIndicator);
+			myXmlTextWriter.WriteAttributeString("Value", VisualIndicator);
 			myXmlTextWriter.WriteEndElement();
 		}
 		if (bCenterStacked && include)
@@ -359,12 +359,12 @@ public partial class Windowset : AWindowset
 		}
 		// These dimensions, layout questions and vertical mulls are written in every mode, so they
 		// always take part in a hash.
-		UnitConfigSerializationHelper.WriteDimensions(myXmlTextWriter, serParams, dimensions, UnitConfigSerializationHelper.DimensionSerializationLevel.ContainedWindowSize, libraryobject);
-		UnitConfigSerializationHelper.WriteQuestions(myXmlTextWriter, serParams, layoutQuestions, UnitConfigSerializationHelper.QuestionSerializationLevel.UnitLayoutShapesSizes);
-		UnitConfigSerializationHelper.WriteMulls(myXmlTextWriter, serParams, vmulls, skipDefaultMulls: false, this.ParadigmPlusAppConfig, libraryobject);
+		UnitConfigSerializationHelper.WriteDimensions(myXmlTextWriter, serParams, dimensions, UnitConfigSerializationHelper.DimensionSerializationLevel.Windowset, libraryobject);
+		UnitConfigSerializationHelper.WriteQuestions(myXmlTextWriter, serParams, layoutQuestions, UnitConfigSerializationHelper.QuestionSerializationLevel.Layout);
+		UnitConfigSerializationHelper.WriteMulls(myXmlTextWriter, serParams, vmulls, false, this.ParadigmPlusAppConfig, libraryobject);
 		if (include)
 		{
-			UnitConfigSerializationHelper.WriteDimensions(myXmlTextWriter, serParams, m_oTipToTipDimensions, UnitConfigSerializationHelper.DimensionSerializationLevel.TipToTipCodeRelevant, libraryobject);
+			UnitConfigSerializationHelper.WriteDimensions(myXmlTextWriter, serParams, m_oTipToTipDimensions, UnitConfigSerializationHelper.DimensionSerializationLevel.WindowsetTipToTip, libraryobject);
 		}
 		// With the ByProducts hash method the windows and sub-units are left out entirely. Their
 		// contribution then has to come from the product list selections and the library
@@ -374,7 +374,7 @@ public partial class Windowset : AWindowset
 			myXmlTextWriter.WriteStartElement("windows");
 			foreach (object window in grid.Windows)
 			{
-				((AWindow)window).GetSerialization(forWindowRepository: false, serParams, myXmlTextWriter);
+				((AWindow)window).GetSerialization(false, serParams, myXmlTextWriter);
 			}
 			myXmlTextWriter.WriteEndElement();
 			if (m_SubUnits != null && ((ArrayList)m_SubUnits).Count != 0)
@@ -382,12 +382,12 @@ public partial class Windowset : AWindowset
 				myXmlTextWriter.WriteStartElement("subunits");
 				foreach (object subUnit in (ArrayList)m_SubUnits)
 				{
-					((AWindow)subUnit).GetSerialization(forWindowRepository: false, serParams, myXmlTextWriter);
+					((AWindow)subUnit).GetSerialization(false, serParams, myXmlTextWriter);
 				}
 				myXmlTextWriter.WriteEndElement();
 			}
 		}
-		LibraryObject.GetWindowsetPKSerialization(this, myXmlTextWriter, forVerticalWindowsetRepository: false, forHashCode, serParams);
+		LibraryObject.GetWindowsetPKSerialization(this, myXmlTextWriter, false, forHashCode, serParams);
 		myXmlTextWriter.WriteEndElement();
 		WindowClassLibTraceHelper.EndDebugTrace(this);
 	}
@@ -704,7 +704,7 @@ public partial class Windowset : AWindowset
 			if (arrayList2.Count - 1 >= i)
 			{
 				window.ID = (Guid)arrayList2[i];
-				SyncWindowSetObjects.SyncWindowData(ref window, (AWindow)arrayList3[i], doDeepSync: true);
+				SyncWindowSetObjects.SyncWindowData(ref window, (AWindow)arrayList3[i], true);
 			}
 			if (((ArrayList)ParentWrapping).Count > 0)
 			{
@@ -725,7 +725,7 @@ public partial class Windowset : AWindowset
 				}
 			}
 			ApplyStandard applyStandard = new ApplyStandard();
-			applyStandard.ApplyStandardToWindow(this, window, DataAccess.GetWindowStandard((Guid)arrayList[i]), DataAccess, doClone: false, alreadyInWindowset: false, DataAccess.GetWindowStandardGroupID((Guid)arrayList[i]), preassignedStandard, AnsweredBy.Standard);
+			applyStandard.ApplyStandardToWindow(this, window, DataAccess.GetWindowStandard((Guid)arrayList[i]), DataAccess, false, false, DataAccess.GetWindowStandardGroupID((Guid)arrayList[i]), preassignedStandard, AnsweredBy.Standard);
 		}
 		// The windows are filled again after every standard has been applied, so the layout
 		// reflects the applied standards.
@@ -757,11 +757,11 @@ public partial class Windowset : AWindowset
 	{
 		XmlDocument xmlDocument = new XmlDocument();
 		xmlDocument.LoadXml(windowsetserialization);
-		return LoadSerialization(xmlDocument.DocumentElement, CheckPKUpdate, oPrefs, renameFiles: false, resetPKId: false, fromExternalDataSource: false);
+		return LoadSerialization(xmlDocument.DocumentElement, CheckPKUpdate, oPrefs, false, false, false);
 	}
 
 	public override sealed string LoadSerialization(XmlNode windowsetnode, bool CheckPKUpdate)
 	{
-		return LoadSerialization(windowsetnode, CheckPKUpdate, null, renameFiles: false, resetPKId: false, fromExternalDataSource: false);
+		return LoadSerialization(windowsetnode, CheckPKUpdate, null, false, false, false);
 	}
 }

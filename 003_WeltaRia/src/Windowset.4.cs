@@ -8,8 +8,6 @@ using Microsoft.Win32;
 using WeltaRia.Data;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Preferences;
-using WeltaRia.Interface;
-using WeltaRia.DataAccessInterface;
 using TraceTool;
 using DorroTo.RenderControl.Primes;
 
@@ -292,7 +290,7 @@ namespace WeltaRia
 					{
 						if(this.MullsDefineStandard)
 						{
-							if(m.MullType == MullTypes.Common || m.MullType == MullTypes.Groove || m.MullType == MullTypes.Field)
+							if(m.MullType == MullTypes.CommonFrame || m.MullType == MullTypes.Groove || m.MullType == MullTypes.FieldMull)
 							{
 								iRetValue += CalculateMullHashCode(m);
 							}
@@ -321,7 +319,7 @@ namespace WeltaRia
 					{
 						if(this.MullsDefineStandard)
 						{
-							if(m.MullType == MullTypes.Common || m.MullType == MullTypes.Groove || m.MullType == MullTypes.Field)
+							if(m.MullType == MullTypes.CommonFrame || m.MullType == MullTypes.Groove || m.MullType == MullTypes.FieldMull)
 							{
 								iRetValue += CalculateMullHashCode(m);
 							}
@@ -346,11 +344,11 @@ namespace WeltaRia
 			int iRetValue = 0;
 			switch(m.QuestionType)
 			{
-				case MullQuestionTypes.Integer:
+				case MullQuestionTypes.FreeNumeric:
 					if(m.CurrentAnswer != null)
 						iRetValue = (m.CurrentAnswer.FloatValue.GetHashCode());
 					break;
-				case MullQuestionTypes.List:
+				case MullQuestionTypes.MultiChoiceNumeric:
 				case MullQuestionTypes.Best:
 					iRetValue = (m.Value.GetHashCode());
 					break;
@@ -367,18 +365,18 @@ namespace WeltaRia
 			int iRetValue = 0;
 			switch(oQ.QuestionType)
 			{
-				case QuestionTypes.Integer:
+				case QuestionTypes.FreeNumeric:
 					if(oQ.CurrentAnswer != null)
 						iRetValue = (oQ.CurrentAnswer.FloatValue.GetHashCode());
 					break;
-				case QuestionTypes.Text:
+				case QuestionTypes.FreeText:
 					if(oQ.CurrentAnswer != null)
 						iRetValue = (oQ.CurrentAnswer.StringValue.GetHashCode());
 					break;
-				case QuestionTypes.List:
+				case QuestionTypes.MultiChoiceNumeric:
 					iRetValue = (oQ.CurrentFloatValue.GetHashCode());
 					break;
-				case QuestionTypes.Combo:
+				case QuestionTypes.MultiChoiceText:
 					iRetValue = (oQ.CurrentStringValue.GetHashCode());
 					break;
 			}
@@ -477,16 +475,16 @@ namespace WeltaRia
 			int iRetValue = 0;
 			switch(oD.QuestionType)
 			{
-				case QuestionTypes.Integer:
+				case QuestionTypes.FreeNumeric:
 					if(oD.CurrentAnswer != null)
 						iRetValue = (oD.CurrentAnswer.FloatValue.GetHashCode());
 					break;
-				case QuestionTypes.Text:
+				case QuestionTypes.FreeText:
 					break;
-				case QuestionTypes.List:
+				case QuestionTypes.MultiChoiceNumeric:
 					iRetValue = (oD.Value.GetHashCode());
 					break;
-				case QuestionTypes.Combo:
+				case QuestionTypes.MultiChoiceText:
 					break;
 			}
 			return iRetValue;
@@ -648,7 +646,7 @@ namespace WeltaRia
 			return mullIdList;
 		}
 
-		private string GetAttrValue(XmlNode node, int Count)
+		private string GetAttrValue(XmlNode node, int Count = 0)
 		{
 			return node.Attributes.Item(Count).Value;
 		}

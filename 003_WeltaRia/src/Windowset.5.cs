@@ -9,7 +9,6 @@ using ZALDETIA.PKError;
 
 
 using WeltaRia.Data;
-using WeltaRia.ClassLibrary;
 
 
 namespace WeltaRia
@@ -184,7 +183,7 @@ namespace WeltaRia
             DimensionList output, Dimension dimension, float fvalue)
         {
             TrackTipToTipDimensionChange(output, dimension, fvalue,
-                AnsweredBy.ParadigmUser);
+                AnsweredBy.User);
         }
 
         /// <summary>
@@ -338,7 +337,7 @@ namespace WeltaRia
             Question question, Answer answer)
         {
             // The obsolete overload treats the answer as given by ParadigmUser.
-            TrackLayoutQuestionChange(question, answer, AnsweredBy.ParadigmUser);
+            TrackLayoutQuestionChange(question, answer, AnsweredBy.User);
         }
 
         public sealed override void TrackLayoutQuestionChange(
@@ -353,7 +352,7 @@ namespace WeltaRia
         {
             // The obsolete overload treats the string answer as given by ParadigmUser.
             TrackLayoutQuestionChange(question, stringvalue, 
-                AnsweredBy.ParadigmUser);            
+                AnsweredBy.User);            
         }
 
         public sealed override void TrackLayoutQuestionChange(
@@ -368,7 +367,7 @@ namespace WeltaRia
                Question question, float floatvalue)
         {
             // The obsolete overload treats the float answer as given by ParadigmUser.
-            TrackLayoutQuestionChange(question, floatvalue, AnsweredBy.ParadigmUser);
+            TrackLayoutQuestionChange(question, floatvalue, AnsweredBy.User);
         }
 
         public sealed override void TrackLayoutQuestionChange(
@@ -788,7 +787,7 @@ namespace WeltaRia
         [Obsolete("You may use the overloaded method which requires to pass in AnsweredBy parameter", false)]
         public sealed override void TrackMullQuestionChange(ExtensibleMullQuestion question, ExtensibleMullAnswer answer, Mull mull)
         {
-            TrackMullQuestionChange(question, answer, mull, AnsweredBy.ParadigmUser);
+            TrackMullQuestionChange(question, answer, mull, AnsweredBy.User);
         }
 
         /// <summary>
@@ -839,7 +838,7 @@ namespace WeltaRia
         public sealed override void TrackMullQuestionChange(ExtensibleMullQuestion question, string stringvalue, Mull mull)
         {
             TrackMullQuestionChange(question, stringvalue, mull,
-                AnsweredBy.ParadigmUser);
+                AnsweredBy.User);
         }
 
         public sealed override void TrackMullQuestionChange(ExtensibleMullQuestion question, string stringvalue,
@@ -884,7 +883,7 @@ namespace WeltaRia
         public sealed override void TrackMullQuestionChange(ExtensibleMullQuestion question, float floatvalue, Mull mull)
         {
             TrackMullQuestionChange(question, floatvalue, mull,
-                AnsweredBy.ParadigmUser);
+                AnsweredBy.User);
         }
 
         public sealed override void TrackMullQuestionChange(ExtensibleMullQuestion question, float floatvalue,
@@ -977,7 +976,7 @@ namespace WeltaRia
             StopTypeEnum stop = dimensions.GetStopType();
             // StopFramework is the strictest value, so the remaining checks are skipped once it is
             // reached.
-            if (stop == StopTypeEnum.StopFramework)
+            if (stop == StopTypeEnum.Stop)
                 return stop;
 
             if (CheckChildren)
@@ -990,7 +989,7 @@ namespace WeltaRia
                     stop = CommonFunctions.GetStricterStopType(stop, w.GetStopType(true));
 
                     // Quit if we find a stop condition
-                    if (stop == StopTypeEnum.StopFramework)
+                    if (stop == StopTypeEnum.Stop)
                         return stop;
                 }
 
@@ -1001,7 +1000,7 @@ namespace WeltaRia
                     stop = CommonFunctions.GetStricterStopType(stop, w.GetStopType(true));
 
                     // Quit if we find a stop condition
-                    if (stop == StopTypeEnum.StopFramework)
+                    if (stop == StopTypeEnum.Stop)
                         return stop;
                 }
 

@@ -10,10 +10,9 @@ using System.Linq;
 using ZALDETIA.CommonLibrary;
 
 using WeltaRia.Data;
-
-using WeltaRia.Rendering;
-
 using ZALDETIA.PKError;
+
+
 
 
 
@@ -155,7 +154,6 @@ namespace WeltaRia
 
 
 
-        public delegate void OnWindowAddedHandler();
 
 
 
@@ -179,19 +177,6 @@ namespace WeltaRia
 
 
 
-        // Not currently used....
-
-        private enum QuestionChangeType
-
-        {
-
-            FloatValue,
-
-            StringValue,
-
-            AnswerValue
-
-        }
 
 
 
@@ -227,7 +212,7 @@ namespace WeltaRia
 
                     {
 
-                        brand = brands.Find(windowSets[0].DataAccess.CurrentBrandID);
+                        brand = brands.Find(b => b.BrandID == windowSets[0].DataAccess.CurrentBrandID);
 
                     }
 

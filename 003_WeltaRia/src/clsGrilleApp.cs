@@ -254,7 +254,7 @@ namespace WeltaRia
     [Obsolete("You may use the overloaded method which requires to pass in AnsweredBy parameter", false)]
     public sealed override void TrackQuestionChange(Question question, Answer answer)
     {
-      TrackQuestionChange(question, answer, AnsweredBy.Program);
+      TrackQuestionChange(question, answer, AnsweredBy.Code);
     }
     
     /// <summary>
@@ -375,7 +375,7 @@ namespace WeltaRia
     [Obsolete("You may use the overloaded method which requires to pass in AnsweredBy parameter", false)]
     public sealed override void TrackQuestionChange(Question question, float floatvalue)
     {
-      TrackQuestionChange(question, floatvalue, AnsweredBy.Program);
+      TrackQuestionChange(question, floatvalue, AnsweredBy.Code);
     }
     
     public sealed override void TrackQuestionChange(Question question, float floatvalue, AnsweredBy answeredBy)
@@ -410,7 +410,7 @@ namespace WeltaRia
     [Obsolete("You may use the overloaded method which requires to pass in AnsweredBy parameter", false)]
     public sealed override void TrackQuestionChange(Question question, string stringvalue)
     {
-      TrackQuestionChange(question, stringvalue, AnsweredBy.Program);
+      TrackQuestionChange(question, stringvalue, AnsweredBy.Code);
     }
 
     public sealed override void TrackQuestionChange(Question question, string stringvalue, AnsweredBy answeredBy)
@@ -515,7 +515,7 @@ namespace WeltaRia
 
 				// if we are in dynamic filtering cross call we need to always return true
 				// this way all window appearances and changes can be loaded into the custom web app
-				if (m_eFilterType == FilteringTypes.DynamicCross)
+				if (m_eFilterType == FilteringTypes.Expression)
 						return true;
 
         // With any filter other than None or DynamicCross, the option is hidden whatever the
@@ -540,6 +540,7 @@ namespace WeltaRia
       get { return m_eFilterType; }
       set { m_eFilterType = value; }
     }
+    public override bool NeedsQuestionChangeLogicForQA { get; set; }
 
 
     //0614-20070 computer program access to database

@@ -83,7 +83,7 @@ namespace WeltaRia
 			alEmailMessages = new ZALDETIA.CommonLibrary.EmailMessageList();
 			alTruncationHistory = new System.Collections.ArrayList();
 
-			this.m_eFilterType = ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.Standard;
+			this.m_eFilterType = ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotFiltered;
 
 			m_oCostModifiers = new PricingModifierList();
 			// -1 means there is no parent pattern.
@@ -615,7 +615,7 @@ namespace WeltaRia
         /// <param name="Quantity"></param>
 		public sealed override void AddCostModifier(string Name, float Value, bool Visible, string ItemNumber, float Quantity)
 		{
-			clsNameValueVisible oNameValue = new ZALDETIA.CommonLibrary.NameValue.clsNameValueVisible(Name, Value.ToString(), Visible, false, false, string.Empty, ItemNumber, Quantity, ZALDETIA.CommonLibrary.PriceModOverrideType.None);
+			clsNameValueVisible oNameValue = new ZALDETIA.CommonLibrary.NameValue.clsNameValueVisible(Name, Value.ToString(), Visible, false, false, string.Empty, ItemNumber, Quantity, ZALDETIA.CommonLibrary.PriceModOverrideType.Unknown);
 			m_oCostModifiers.Add(oNameValue);
 		}
 		public override PricingModifierList CostModifiers
@@ -1058,10 +1058,10 @@ namespace WeltaRia
 			{
                 // EvaluationMode shows the pattern even when bVisible is false. Any filter other
                 // than Standard or EvaluationMode hides it.
-                if (this.m_eFilterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.EvaluationMode)
+                if (this.m_eFilterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.FormulaFiltered)
                     return true;
 
-				return bVisible && this.m_eFilterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.Standard; 
+				return bVisible && this.m_eFilterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotFiltered; 
 			}
 			set	{ bVisible = value; }
 		}

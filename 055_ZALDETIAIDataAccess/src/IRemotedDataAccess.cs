@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.NameValue.ClientGroupingHistory;
 using ZALDETIA.CommonLibrary.PKConformanceRules;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.Scheduling;

@@ -102,6 +102,27 @@ namespace ZALDETIA.IDataAccess
             UserID = new Guid(node.SelectSingleNode("UserID").InnerText);
             ApplicationVersion = node.SelectSingleNode("ApplicationVersion").InnerText;
         }
+        protected override byte[] GetBinarySerialization(SerializationWriter writer, bool CalledFromParent)
+        {
+            writer.WriteOptimized((short)1);
+            QuoteInfo.GetBinarySerialization(writer);
+            writer.Write(MachineID);
+            writer.Write(UserID);
+            writer.Write(ApplicationVersion);
+            return SerializationWriter.ReturnData(writer, CalledFromParent);
+        }
+
+        protected override void LoadBinarySerialization(SerializationReader reader, bool CalledFromParent)
+        {
+            if (reader.ReadOptimizedInt16() != 1)
+                throw new Exception(SerializationReader.GetVersionMismatchMessage());
+            QuoteInfo.LoadBinarySerialization(reader);
+            MachineID = reader.ReadGuid();
+            UserID = reader.ReadGuid();
+            ApplicationVersion = reader.ReadString();
+            if (!CalledFromParent) reader.Close();
+        }
+
 		/// <summary>
 		/// Starts with an empty list, empty GUIDs and an empty version string, so GetSerialization
 		/// works on a new instance.

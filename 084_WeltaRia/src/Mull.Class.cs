@@ -16,6 +16,7 @@ namespace WeltaRia
     public class Mull : MarshalByRefObject, ICloneable, IMulled
     {
         private Dictionary<int, PrimeContainer> m_lPCs;
+        private object m_oShape;
 
         public Mull()
         {
@@ -206,15 +207,34 @@ namespace WeltaRia
             }
         }
 
+        /// <summary>The shape a shaped mull is drawn with (a Slope, PointTop or Radius), null for a straight one.</summary>
         public object GetShape()
         {
-            return oPC;
+            return m_oShape;
         }
 
         public void SetShape(object shape)
         {
-            if (shape is PrimeContainer pc)
-                oPC = pc;
+            m_oShape = shape;
+        }
+
+        /// <summary>A sloped mull: its short and tall side, facing one way.</summary>
+        public class Slope
+        {
+            public FacingTypes Facing;
+            public float ShortSide, TallSide;
+        }
+
+        /// <summary>A mull under a pointed top: its width, the peak's height and the heights at both sides.</summary>
+        public class PointTop
+        {
+            public float Width, PeakHeight, LeftHeight, RightHeight;
+        }
+
+        /// <summary>A curved mull: an arc about its center from StartAngle to EndAngle.</summary>
+        public class Radius
+        {
+            public float XCenter, YCenter, MullRadius, StartAngle, EndAngle;
         }
 
         /// <summary>The container of a drawing section: oPC for none, the primary one or number 0, else one per section number.</summary>

@@ -7,6 +7,22 @@ namespace ZALDETIA.CommonLibrary
         SQLite = 1,
         SQLCE = 2,
         SqlServer = 3,
-        Access = OleDb
+        Access = OleDb,
+        Jet = OleDb,
+        MSJet = OleDb,
+        SqlLite = SQLite,
+        Sqlite = SQLite,
+        DP_TYPE_SQLSERVERCE = SQLCE,
+        SqlCE = SQLCE,
+        SqlCe = SQLCE,
+        SqlServerCE = SQLCE,
+        SqlServerCe = SQLCE,
+        SqlServerCe35 = SQLCE,
+        SqlServerCompact = SQLCE,
+        Microsoft = SqlServer,
+        SQL = SqlServer,
+        Sql = SqlServer,
+        SQLServer = SqlServer,
+        SqlServer2005 = SqlServer
     }
 }

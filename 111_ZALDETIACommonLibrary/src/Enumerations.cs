@@ -115,6 +115,7 @@ namespace ZALDETIA.CommonLibrary
         Parts = 4,
         StockUnits = 8,
         SqlToAccess = 16,
+        Sql_To_Access_Databases = SqlToAccess,
         // Use power of 2 values for each database name 
     }
 

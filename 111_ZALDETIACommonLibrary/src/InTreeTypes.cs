@@ -6,6 +6,8 @@ namespace ZALDETIA.CommonLibrary
         RetailProductCategory = 0,
         WindowSet,
         Question,
-        SeriesFamily
+        SeriesFamily,
+        ProductCategory = RetailProductCategory,
+        Tree = 4
     }
 }

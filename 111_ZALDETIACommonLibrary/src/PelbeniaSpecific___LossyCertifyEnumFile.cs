@@ -502,6 +502,7 @@ namespace ZALDETIA.CommonLibrary
 		LinearlFeet,
 		Hours,
 		Decimal_MM = Metric,
+		Domestic = Imperial,
 		Measurement_Up = 4,
 		Measurement_Down = 5,
 		Measurement_Nearest = 6
@@ -560,7 +561,11 @@ namespace ZALDETIA.CommonLibrary
 		Success,
 		Fail_NoResult,
 		Fail_Ambiguous,
-		Fail_OtherErrors
+		Fail_OtherErrors,
+		HasData = Success,
+		MissingData = Fail_NoResult,
+		Ambiguous = Fail_Ambiguous,
+		Unresolved = Fail_OtherErrors
 	}
 
 	public enum NFRCFields
@@ -839,7 +844,9 @@ namespace ZALDETIA.CommonLibrary
 		AssemblyLoading = 0x08,
 		MRUPreLoad = 0x10,
 		MRUEviction = 0x20,
-		ClassAddedToCache = 0x40
+		ClassAddedToCache = 0x40,
+		Assembly = AssemblyLoading,
+		MRU = MRUPreLoad
 	}
 
 	public enum PKConversionErrorLevels
@@ -873,7 +880,25 @@ namespace ZALDETIA.CommonLibrary
 		GrilleEngine,
 		WorkStation,
 		Database,
-		AttributeDB
+		AttributeDB,
+		LocalDLL,
+		AWindow = Window,
+		PKDLLWindow = Window,
+		AWindowset = Windowset,
+		PKDLLWindowset = Windowset,
+		WindowSet = Windowset,
+		AGrilleApp = GrilleApp,
+		Grille = GrilleApp,
+		PKDLLType_GrilleApp = GrilleApp,
+		AGrillePattern = GrillePattern,
+		PKDLLType_GrillePattern = GrillePattern,
+		ParametricAssembly = Parametric,
+		Windowgroup = WindowGroup,
+		AMullWindowGroup = Wrap,
+		Wrapping = Wrap,
+		AVSAPKLibrary = PKLibrary,
+		PKLIBRARY = PKLibrary,
+		RaptorDB = AttributeDB
 	}
 
 	/// <summary>

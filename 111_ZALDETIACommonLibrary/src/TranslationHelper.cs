@@ -14,6 +14,12 @@ namespace ZALDETIA.CommonLibrary
                 m_dPriceModsTranslations[lcid + "|" + originalName] = translatedName;
         }
 
+        public static bool HasPriceModsTranslations()
+        {
+            lock (m_dPriceModsTranslations)
+                return m_dPriceModsTranslations.Count > 0;
+        }
+
         public static string TranslateName(int lcid, string name)
         {
             string translatedName;

@@ -17,6 +17,9 @@ namespace WeltaRia
         public BOMGroupList(System.Collections.ICollection collection)
             : base(collection) { }
 
+        /// <summary>Set when the groups change, so the bill of materials is built again.</summary>
+        public bool BillOfMaterialsDirty { get; set; }
+
         /// <summary>
         /// Add takes a group name string and wraps it in a new BOMGroup, or a BOMGroup itself (a
         /// window merges its grille pattern's groups so); anything else throws InvalidCastException.

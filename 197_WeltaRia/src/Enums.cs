@@ -76,7 +76,9 @@ namespace WeltaRia
         Locked,
         Unlocked,
         CheckWindowQuestions,
-        Default
+        Default,
+        SetToValue,
+        AutoScale
     }
 
     public enum CommonLogicValues
@@ -85,7 +87,10 @@ namespace WeltaRia
         VisibleOnOne,
         AlwaysDisplay,
         NeverDisplay,
-        None
+        None,
+        Auto,
+        Manual,
+        CalculatedNonEditable
     }
 
     public enum CompiledPKDLLTypes
@@ -184,6 +189,8 @@ namespace WeltaRia
         Unavailable = 0,
         Available = 1,
         NotSpecified = 2,
+        InsideHardware = 3,
+        ShowBoth = 4,
     }
 
     public enum GeneralShapeTypesApp
@@ -844,6 +851,7 @@ namespace WeltaRia
         FreeNumeric = 1,
         FreeText = 2,
         MultiChoiceText = 3,
+        Separator
     }
 
     public enum QuickCodeTypes
@@ -1012,7 +1020,11 @@ namespace WeltaRia
         Custom1 = 11,
         Custom2 = 12,
         CallSize = 13,
-        None
+        None,
+        All,
+        JamToJam,
+        DimensionAngleSide,
+        DimensionAngleSideDefault
     }
 
 

@@ -6,6 +6,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
     public enum QuoteTypes
     {
         Normal,
-        TwoStep
+        TwoStep,
+        Unknown
     }
 }

@@ -183,6 +183,8 @@ namespace WeltaRia
     public enum RaptorDBAttributeSchemaVersion
     {
         Initial = 0,
-        TrimTrailingSpaces = 1
+        TrimTrailingSpaces = 1,
+        Version0 = Initial,
+        Version1 = TrimTrailingSpaces
     }
 }

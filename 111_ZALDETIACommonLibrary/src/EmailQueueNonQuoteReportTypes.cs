@@ -1,0 +1,8 @@
+// EmailQueueNonQuoteReportTypes: missing from the first commit; written from its callers (the remoted data access queues a
+// report that belongs to no quote with its type, stored as a byte). No caller names a member.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum EmailQueueNonQuoteReportTypes : byte
+    {
+    }
+}

@@ -1,0 +1,51 @@
+using System;
+using System.Collections.Generic;
+using WeltaRia;
+using Xunit;
+
+namespace Suite.Tests
+{
+    public class WindowTests
+    {
+        [Fact]
+        public void WindowSizeIsReadFromItsDimensionAnswersAndSetOnlyToAnOfferedAnswer()
+        {
+            Window w = new Window();
+            Dimension width = new Dimension("Width", MeasurementTypes.Width, QuestionTypes.MultiChoiceNumeric);
+            width.Answers.Add(new Answer("24", true, 24f));
+            width.Answers.Add(new Answer("36", true, 36f));
+            Dimension height = new Dimension("Height", MeasurementTypes.Height, QuestionTypes.FreeNumeric);
+            height.Value = 48f;
+            w.Dimensions.Add(width);
+            w.Dimensions.Add(height);
+
+            w.Width = 36f;
+            Assert.Equal(36f, w.Width);
+            Assert.Equal(48f, w.Height);
+            Assert.True(w.StickyWidth);
+
+            w.Width = 30f;   // no such answer: the width stays
+            Assert.Equal(36f, w.Width);
+        }
+
+        [Fact]
+        public void LookTakesTheRatioOfTheAnsweredDimensionAndKeepsItsSize()
+        {
+            Ratio thirds = new Ratio(1, "1/3", LookConfigurations.Columns, Guid.NewGuid(), new List<float> { 1f, 2f });
+            Ratio halves = new Ratio(2, "1/2", LookConfigurations.Columns, Guid.NewGuid(), new List<float> { 1f, 1f });
+            Look look = new Look(1, LookConfigurations.Columns, null, null, null, null, new List<ABaseLook>(), new List<Ratio> { thirds, halves });
+            Dimension ratio = new Dimension("Ratio");
+            ratio.CurrentAnswer = new Answer("1/2") { ID = halves.AnswerID };
+
+            look.SetWidth(72f);
+            look.SetHeight(60f);
+            look.SetRatio(ratio);
+            look.SetRatio(Guid.NewGuid());   // an answer no ratio belongs to changes nothing
+
+            Assert.Same(halves, look.SelectedRatio);
+            Assert.Equal(72f, look.GetWidth());
+            Assert.Equal(60f, look.GetHeight());
+            Assert.Equal(LookStatusFlag.BaseLookRatiosChanged, look.LookAction);
+        }
+    }
+}
