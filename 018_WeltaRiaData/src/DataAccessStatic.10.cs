@@ -10,19 +10,13 @@ using WeltaRia;
 using ZALDETIA.LocalDataAccess;
 using ZALDETIA.CommonLibrary;
 using System.Runtime.ConstrainedExecution;
-using ZALDETIA.LocalDataAccess.DataAccessWithRetry;
 using FENMERO.ParadigmSqlRetry;
 using System.Linq;
 using ZALDETIA.CommonLibrary.ProductGroups;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
 using System.Runtime;
-using ZALDETIA.SolvaLin;
 using System.IO.Compression;
-using WeltaRia.Data.Transformers.Product;
-using WeltaRia.Data.Transformers.Questions;
 using WeltaRia.Data.Cache;
-using FENMERO.LocalDataAccess.DataAccessWithRetry;
-using WeltaRia.Data.Retrievers.Questions;
 
 namespace WeltaRia.Data
 {
@@ -31,7 +25,7 @@ namespace WeltaRia.Data
 		#region AddInfoLinks
 
 		internal static void LoadWindowQuestions(AWindow window, IDbConnection Connection,
-			DBSchemaVersions SchemaVersion, bool EnableTranslator, Translator Translator, bool RemoteMode, WeltaRia.SeldaVexAppConfig AppConfig)
+			DBSchemaVersions SchemaVersion, bool EnableTranslator, Translator Translator, bool RemoteMode, ParadigmPlusAppConfig AppConfig)
 		{
 			// The optional group columns are appended only for schema versions that have them. The
 			// reads further down must use the same version checks, or the reader will ask for a
@@ -242,7 +236,7 @@ namespace WeltaRia.Data
 			// keeps two readers from being open on the same connection at once. SetDefaultAnswer
 			// needs the answers, so it must come last.
 			LoadWindowQuestionAnswers(window, Connection, SchemaVersion, EnableTranslator, Translator, RemoteMode);
-            SetDefaultAnswer(window.QuestionGroups, window.SeldaVexAppConfig);
+            SetDefaultAnswer(window.QuestionGroups, window.ParadigmPlusAppConfig);
 		}
 
 		public static void AddInfoLinks(IInfoLinkEntity item, IDataReader reader, TranslationTables translationTables, string id, bool enableTranslator, Translator translator)
@@ -318,7 +312,7 @@ namespace WeltaRia.Data
 		#endregion
 		
 		internal static QuestionList GetWindowSetLayoutQuestions(int WSID, DBSchemaVersions SchemaVersion, bool IsRemote, DataProviderType? LocalDataProviderType,
-			bool EnableTranslator, Translator Translator, IDbConnection Connection, WeltaRia.SeldaVexAppConfig AppConfig)
+			bool EnableTranslator, Translator Translator, IDbConnection Connection, ParadigmPlusAppConfig AppConfig)
 		{
 			QuestionList layoutQuestions = new QuestionList();
 
@@ -457,7 +451,7 @@ namespace WeltaRia.Data
 				string securityXML, OnDemandConnection connection,
 				DataProviderType? localDataProviderType, 
 				DBSchemaVersions schemaVersion,
-				SeldaVexAppConfig appConfig,
+				ParadigmPlusAppConfig appConfig,
 				LinkedObjectsForProductGroupsFlags usedProductGroupObjectFilterTypes, 
 				clsProductGroupsHelper productGroupHelper, Hashtable productGroups, ZALDETIA.CommonLibrary.ClientInfo client, ZALDETIA.User.clsUser user, WebConfiguratorContext currentContext,
 				string businessSegmentCode, int brandID,

@@ -11,19 +11,12 @@ using System.Text;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.ConfiguratorAndEditor;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
-using ZALDETIA.CommonLibrary.ConfiguratorAndEditor.OrgUnit;
 using ZALDETIA.CommonLibrary.ProductGroups;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia.Data;
 using WeltaRia.Data.Cache;
 using ZALDETIA.User;
 using FENMERO.ParadigmSqlRetry;
-using WeltaRia.PriceSet;
-using TraceToolSharedLoggers;
-using FENMEROLicense;
-using PKError;
-using FENMERO.ParadigmPlus.Data;
-using LineItems;
 
 namespace WeltaRia.Data
 {

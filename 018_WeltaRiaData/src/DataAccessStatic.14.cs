@@ -5,12 +5,10 @@ using System.Data;
 using Diag = System.Diagnostics;
 using System.Globalization;
 using System.Text;
-using WeltaRia.ConfigurationData;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.BillOfMaterials;
 using System.Data.SQLite;
 using System.Linq;
-using WeltaRia.CacheClasificationGeneration.UniqueSeriesGeneration;
 using System.Runtime.Caching;
 
 namespace WeltaRia.Data

@@ -10,9 +10,6 @@ using ZALDETIA.CommonLibrary.TerminalServer;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
 using ZALDETIA.CommonLibrary.ProductGroups;
-using ZALDETIA.CommonLibrary.CustomLogging;
-using WeltaRia.Exceptions;
-using ZALDETIA.CustomPermissions;
 
 namespace WeltaRia.Data
 {

@@ -7,15 +7,8 @@ using System.Drawing;
 using System.Xml;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.WebServicesCommon.Crypto;
-using ZALDETIA.CommonLibrary.CommonSecurity;
-using ZALDETIA.CommonLibrary.DataManagement;
-using ZALDETIA.CommonLibrary.DataManagement.DataContainer;
-using ZALDETIA.CommonLibrary.HelperLibrary;
 using ZALDETIA.CommonLibrary.Preferences;
-using WeltaRia.AppConfig;
 using ZALDETIA.CommonLibrary.Quotation;
-using WeltaRia.CustomPanel;
 using ZALDETIA.CommonLibrary.ConfiguratorAndEditor;
 
 namespace WeltaRia.Data

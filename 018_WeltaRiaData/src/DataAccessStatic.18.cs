@@ -9,7 +9,7 @@ using System.Data.SqlClient;
 namespace WeltaRia.Data
 {
     #pragma warning disable CC0022 // Should dispose object (file streams etc).
-    internal class DataAccessStatic
+    internal partial class DataAccessStatic
     {
         /// <summary>
         /// Builds one SELECT over the release or staging table, using the field mappings. Each

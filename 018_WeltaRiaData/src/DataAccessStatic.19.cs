@@ -9,15 +9,8 @@ using System.Data.SQLite;
 using System.Text;
 using Microsoft.Win32.SafeHandles;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.ClassLibrary;
-using ZALDETIA.Interface;
 using WeltaRia.Data;
-using WeltaRia.DataAccessInterfaces;
-using WeltaRia.IStockUnitDataAccess;
-using WeltaRiaWebServicesCommon;
 using System.Globalization;
-using ZALDETIA.ParadigmSqlRetry;
-using WeltaRiaAppConfig;
 using System.Runtime.Caching;
 
 namespace WeltaRia.Data

@@ -1,15 +1,8 @@
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Database;
 using ZALDETIA.LocalDataAccess;
-using ZALDETIA.LocalDataAccess.SQL;
 using WeltaRia;
-using WeltaRia.Attributes;
-using WeltaRia.Collections;
-using WeltaRia.Configuration.Sections;
 using WeltaRia.Data;
 using WeltaRia.Data.Cache;
-using WeltaRia.Data.SQL.Helpers;
-using WeltaRia.Events;
 using ZALDETIA.User;
 using System;
 using System.Collections.Generic;
@@ -17,7 +10,6 @@ using System.Data;
 using System.Globalization;
 using System.Linq;
 using System.Text;
-using WindowClassLibrary;
 using FENMERO.ParadigmSqlRetry;
 using static ZALDETIA.CommonLibrary.SQLHelper;
 

@@ -7,7 +7,6 @@ using System.IO;
 using ZALDETIA.CommonLibrary;
 using WeltaRia;
 using TraceTool;
-using PKError;
 
 namespace WeltaRia.Data
 {

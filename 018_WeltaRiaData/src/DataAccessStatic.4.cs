@@ -5,7 +5,6 @@ using System.Data;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.ProductGroups;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
-using ZALDETIA.CommonLibrary.ExceptionHandling;
 using ZALDETIA.User;
 
 namespace WeltaRia.Data

@@ -10,7 +10,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.ProductGroups;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
 using WeltaRia.Data.Cache;
-using WeltaRiaAppConfig;
 
 using FENMERO.ParadigmSqlRetry;
 

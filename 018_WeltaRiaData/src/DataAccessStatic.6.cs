@@ -5,12 +5,8 @@ using System.Collections.Generic;
 using System.IO;
 using System.Drawing.Text;
 using System.Reflection;
-using WinFormExt;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.ProductGroups;
-using ZALDETIA.CommonLibrary.PKError;
-using ZALDETIA.CommonLibrary.AppTracing;
-using ZALDETIA.CommonLibrary.AppTracing.Configuration;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
 namespace WeltaRia.Data
 {

@@ -7,7 +7,7 @@ using ZALDETIA.CommonLibrary.ProductGroups;
 
 namespace WeltaRia.Data
 {
-    internal class DataAccessStatic
+    internal partial class DataAccessStatic
     {
 
         /// <summary>

@@ -1,5 +1,4 @@
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.DataAccessInterface;
 using System;
 using System.Collections.Generic;
 using System.Data;

@@ -4,17 +4,11 @@ using System.Data;
 using System.Linq;
 using System.Xml.Serialization;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.Interface;
 using ZALDETIA.LocalDataAccess;
 using ZALDETIA.User;
-using CommonLibrary;
 using WeltaRia.Data.Cache;
-using ZALDETIA.CommonLibrary.WindowPrices;
-using ZALDETIA.CommonLibrary.QuotePackage;
 using WeltaRia.Data;
 using FENMERO.ParadigmSqlRetry;
-using Interface;
-using User;
 
 namespace WeltaRia.Data
 {

@@ -1,4 +1,3 @@
-using ZALDETIA.Nomenclature.Schemas.V1;
 
 namespace WeltaRia.Data
 {

@@ -8,7 +8,6 @@ using System.Data.SQLite;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.ApplicationLayer;
 using WeltaRia;
 using ZALDETIA.LocalDataAccess;
 

@@ -32,7 +32,7 @@ namespace WeltaRia.Data
 
         #endregion
 
-        private NFRCValueList GetNFRCValuesFromDatabase(WeltaRia.NFRCWindow SourceWindow)
+        private NFRCValueList GetNFRCValuesFromDatabase(NFRCWindow SourceWindow)
         {
             NFRCValueList valueList = new NFRCValueList();
 

@@ -7,7 +7,6 @@ using System.Diagnostics;
 using System.Linq;
 using System.Text;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Caching;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia;

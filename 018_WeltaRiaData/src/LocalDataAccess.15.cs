@@ -1,12 +1,8 @@
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.Interface;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia;
 using WeltaRia.DoorModels;
-using WeltaRia.Extensions;
 using ZALDETIA.User;
-using ZALDETIAClassFactory;
-using RaptorDB.ParadigmPlusSQLContext;
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -18,7 +14,6 @@ using System.Data.SqlTypes;
 using System.Linq;
 using System.Runtime.Caching;
 using FENMERO.ParadigmSqlRetry;
-using static WeltaRia.ParadigmPlusDBSchemaConstants;
 using WeltaRia.Data.Cache;
 
 namespace WeltaRia.Data;

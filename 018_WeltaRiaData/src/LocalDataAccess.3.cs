@@ -9,11 +9,9 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.ProductGroups;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
-using ZALDETIA.CommonLibrary.QuestionsHelper;
 using ZALDETIA.LocalDataAccess;
 
 using ZALDETIA.User;
-using ZALDETIAClassFactory;
 
 using RaptorDB;
 using FENMERO.ParadigmSqlRetry;

@@ -7,8 +7,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia;
 using System.Runtime.Caching;
-using PaperStock;
-using ZALDETIA.Language;
 using System.Data.Common;
 
 #region USING DON'T PUT USING STATEMENTS BELOW THIS REGION

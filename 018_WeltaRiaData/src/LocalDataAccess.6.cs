@@ -8,11 +8,9 @@ using System.Reflection;
 using System.Threading;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.LocalDataAccess;
-using WeltaRia.WindowHelp;
 using FENMERO.ParadigmSqlRetry;
 using System.Runtime.Caching;
 using WeltaRia.Data.Cache;
-using WeltaRia.User;
 
 namespace WeltaRia.Data
 {

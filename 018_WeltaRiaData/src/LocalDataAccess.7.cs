@@ -6,7 +6,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.ProductGroups;
 using ZALDETIA.User;
 
-using PKError = WeltaRia.PKError;
 using DBFactory = ZALDETIA.LocalDataAccess.DBFactory;
 
 

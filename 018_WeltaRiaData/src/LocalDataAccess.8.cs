@@ -2,7 +2,6 @@ using System;
 using System.Data;
 using System.Data.Common;
 
-using ZALDETIA.Language;
 using ZALDETIA.CommonLibrary;
 using WeltaRia;
 

@@ -11,7 +11,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
 using ZALDETIA.CommonLibrary.ProductGroups;
 
-using ZALDETIA.Interface;
 using ZALDETIA.LocalDataAccess;
 
 using ZALDETIA.User;

@@ -13,14 +13,8 @@ using System.Text;
 using System.Xml.Serialization;
 using Microsoft.Win32;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Configuration;
-using ZALDETIA.CommonLibrary.Configuration.Attributes;
-using ZALDETIA.CommonLibrary.Exceptions;
-using ZALDETIA.CommonLibrary.LocalConfiguration;
-using ZALDETIA.CommonLibrary.ParadigmConfiguration.Attributes;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Security;
-using ZALDETIA.CommonLibrary.WindowConfiguration;
 using WeltaRia;
 using WeltaRia.Data;
 

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
-using WeltaRia.Data.DataAccessInterface;
 using FENMERO.ParadigmSqlRetry.Policy;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 

@@ -1,6 +1,4 @@
 using WeltaRia;
-using ZALDETIA.Nomenclature.Schemas.V1;
-using WeltaRia.Model;
 
 namespace WeltaRia.Data
 {

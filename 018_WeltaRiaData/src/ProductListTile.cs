@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.DataAccessInterface;
 using WeltaRia.Data;
 
 namespace WeltaRia.Data

@@ -10,7 +10,6 @@ using System.Transactions;
 using System.Drawing.Imaging;
 using WeltaRia;
 using ZALDETIA.CommonLibrary;
-using DataAccessInterface;
 
 using ZALDETIA.User;
 using FENMERO.ParadigmSqlRetry.SqlServer;

@@ -4,13 +4,9 @@ using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
 using System.Data.SqlClient;
 using System.Data.SqlServerCe;
 using WeltaRia.Data;
-using WeltaRia.Services;
-using WeltaRiaInformationServices;
 using ZALDETIA.CommonLibrary;
-using WeltaRiaInformationServices.Entity;
 using System.Linq;
 using ZALDETIA.CommonLibrary.ProductGroups;
-using ZALDETIA.CommonLibrary.Services;
 
 namespace WeltaRia.Data
 {

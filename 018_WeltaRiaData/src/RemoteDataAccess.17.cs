@@ -6,18 +6,12 @@ using System.Data.SqlClient;
 using System.Data.SqlServerCe;
 using System.Data.SQLite;
 using System.Linq;
-using WeltaRia.XML;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.AutoCAD;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.ProductGroups;
-using ZALDETIA.CommonLibrary.Transformations;
-using ZALDETIA.CommonLibrary.User;
 using ZALDETIA.CommonLibrary.Brands;
-using WeltaRia.DataAccess.StockUnit;
 using WeltaRia.DoorModels;
-using WeltaRia.WebServices.Utility;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
 namespace WeltaRia.Data

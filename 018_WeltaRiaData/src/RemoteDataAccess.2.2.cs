@@ -9,10 +9,6 @@ using System.Text;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.ProductGroups;
 using WeltaRia;
-using ZALDETIA.PKError.PKCollectors.Extensions;
-using ZALDETIA.TraceTool;
-using DataAccessInterface;
-using WindowClassLibrary;
 using ParadigmSqlRetry = FENMERO.ParadigmSqlRetry;
 
 namespace WeltaRia.Data

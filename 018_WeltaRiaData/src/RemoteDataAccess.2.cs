@@ -3,18 +3,14 @@ using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
 using System.Collections;
-using ZALDETIA.CommonLibrary.ModelArrangementBuilding;
 
 using FENMERO.ParadigmSqlRetry.SqlServer;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.GrillePrefixing;
 using ZALDETIA.User;
-using ZALDETIA.Data;
 using WeltaRia;
 using ZALDETIA.CommonLibrary.ProductGroups;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.CommonLibrary.PKConfigurator;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
 
 namespace WeltaRia.Data

@@ -10,7 +10,6 @@ using System.Linq;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.General;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Security;
 using WeltaRia;

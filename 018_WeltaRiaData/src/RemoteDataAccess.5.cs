@@ -1,4 +1,3 @@
-using WeltaRia.DataAccessInterface;
 using System;
 using System.Data;
 using System.Data.SqlClient;

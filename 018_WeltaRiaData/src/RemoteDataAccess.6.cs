@@ -10,10 +10,8 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.ProductGroups;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
-using ZALDETIA.CommonLibrary.Traceability;
 using WeltaRia.Data.Cache;
 using ZALDETIA.User;
-using ZALDETIA.WindowClassLibrary;
 
 using RaptorDB;
 

@@ -11,12 +11,9 @@ using System.Text;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
 using ZALDETIA.CommonLibrary.ProductGroups;
-using ZALDETIA.DataAccessInterface;
 using WeltaRia.Data.Cache;
-using ZALDETIA.ParadigmSqlRetry;
 using ZALDETIA.User;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using Pk.DataAccess;
 
 namespace WeltaRia.Data
 {

@@ -14,22 +14,12 @@ using ZALDETIA.CommonLibrary.Quotation;
 using System.Globalization;
 using ZALDETIA.StockUnitDataAccess;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using FENMERO.ParadigmSqlRetry.SqlServer.Abstractions;
 using System.Data.SQLite;
-using FENMERO.ParadigmSqlRetry.Abstractions;
-using WeltaRia.DataAccessInterface.SchemaObjects;
 using WeltaRia.Data.Cache;
 using System.Data.Common;
-using ZALDETIA.CommonLibrary.Promotions;
-using StockUnit = ZALDETIA.CommonLibrary.StockUnit;
-using ZALDETIA.CommonLibrary.QuoteManager;
-using WeltaRia.DataAccess;
-using ZALDETIA.CommonLibrary.PricingEngine;
 using ZALDETIA.CommonLibrary.ProductGroups;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
 using RaptorDB;
-using WeltaRia.DataAccessInterface;
-using WeltaRia.DataAccessModel;
 
 
 namespace WeltaRia.Data

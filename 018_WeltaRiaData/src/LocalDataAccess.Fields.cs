@@ -1,0 +1,135 @@
+// The fields of LocalDataAccess that its other pieces use and no file declared: the same names and types as
+// RemoteDataAccess's, with the local store's own (locker, trace prefix, provider type, caches, discounts).
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Data.Common;
+using WeltaRia;
+using ZALDETIA.CommonLibrary;
+using ZALDETIA.CommonLibrary.Preferences;
+using ZALDETIA.CommonLibrary.Quotation;
+using ZALDETIA.CommonLibrary.ProductGroups;
+using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
+using ZALDETIA.LocalDataAccess;
+using WeltaRia.Data.Cache;
+using RaptorDB;
+
+namespace WeltaRia.Data
+{
+    public partial class LocalDataAccess
+    {
+        private readonly object m_oLocker = new object();
+        private const string m_cTracePrefix = "LocalDataAccess";
+        private DataProviderType m_ProviderType;
+        private DbConnection pplusConn;
+        private ZALDETIACache oCache;
+        private ZALDETIACache oParametricCache;
+        private DiscountInfoList m_oAvailableDiscounts;
+        private PromotionList m_oAvailablePromotions;
+        private AppliedPromotionList m_oAppliedPromotions;
+        private WarrantyList m_oWarrantiesAvailable;
+        private ParadigmPlusAppConfig m_oAppConfig = null;
+        private DBSchemaVersions m_eCurrentSchemaVersion;
+        private Translator m_oTranslator;
+        private bool m_bEnableTranslator;
+        private DataAccessCacheTimeToLiveSettings m_oCacheSettings;
+        private FENMEROObjectCache m_oCache;
+        private int m_iCurrentBrandID;
+        private PKDataCache m_oPKDataCache;
+        private CentralizedProductFilterRuleSet CentralizedProductFilterRules { get; set; }
+        public bool CreatingPKCache { get;  set; }
+        private ClientInfo oClientInfo;
+        private User.clsUser oUser;
+        private string m_sBizSegmentCode;
+        private clsProductGroupsHelper m_oProductGroupHelper = null;
+        private Hashtable m_ahPropertyBag;
+        private HashSet<int> m_FilteredWindowSetsCache;
+        private PKDataMethods ePKDataMethod;
+        private clsPreferencesList preferences = null;
+        private WebConfiguratorContext m_eWebContext;
+        private Dictionary<int, Template> m_oSeriesFamilyCache;
+        private Guid m_gClientID = Guid.Empty;
+        private Dictionary<int, LocalDataAccess> m_dicBrandToDA = null;
+        private ZALDETIACacheGeneric<int, QuestionGroupList> m_WrapQACache;
+        private ZALDETIACacheGeneric<int, AWindowset> m_WindowSetCache;
+        protected string m_sCenterPointDB;
+        private int m_iWSID;
+        private Dictionary<int, bool> m_oPKClientGroupingCache;
+        private Dictionary<string, string> m_oConfiguratorSettingsCache;
+        private ZALDETIA.CommonLibrary.NameValue.NameID m_oCachedNomenclatureVersionID;
+        private bool m_bUseRaptorDB;
+        private ZALDETIACacheGeneric<string, CallWidthToCallHeightList> m_WindowsetCallSizeCache;
+        private ZALDETIACacheGeneric<string, AWindow> m_TemplatedWindowCache;
+        private Dictionary<int, List<List<string>>> m_QuestionFilteringLookupTable;
+        private ZALDETIACacheGeneric<string, DrawingOffsetList> m_OffsetCache;
+        private ZALDETIACacheGeneric<string, LimitationValueList> m_LimValCache;
+        private ZALDETIACacheGeneric<string, DimensionAnswerTargetValueList> m_ExtraCallSizeCache;
+        private ZALDETIACacheGeneric<string, CallWidthToCallHeightList> m_CallSizeCache;
+        private string sSecurityXML;
+        private List<int> m_oReferencedBrandIDs = null;
+        private Dictionary<string, Guid> m_oDimAttrSingleIDCache;
+        private Dictionary<string, string> m_oDimAttrSingleCache;
+        private Dictionary<string, string> m_oDimAttrBestFitCache;
+        private Dictionary<QAPair, NomenclatureMappingRuleList> m_oCachedMappingRulesPerAnswer;
+        private List<BrandDataAccessInitialization> m_oBrandInitList = null;
+        private List<DeferredConversionData> m_lDeferredConversionData;
+        private bool m_bNewDimPricingTable = false;
+        private ZALDETIACacheGeneric<int, Mull> m_VMullCache;
+        private ZALDETIACacheGeneric<int, Mull> m_HMullCache;
+        private DateTime dtEffectiveDate;
+        private Dictionary<NFRCWindow, Dictionary<int, NFRCValue2>> _NFRCValueLookupCache;
+        private IASIClassFactory moClassFactory = null;
+        private NomenclatureVersionList m_oEffectiveNomenclatureVersions;
+        private WrappingQAGroup m_oCachedWrappingQAGroup;
+        private DimensionGroup m_oCachedWindowDimensionGroup;
+        private ARaptorDBString m_oAttributeTableTwoAttrKey;
+        private ARaptorDBString m_oAttributeTableThreeAttrKey;
+        private int m_iCachedMappingRuleVersionID;
+        private Dictionary<string, WeltaRia.EntryDoorGlassDefinition> m_dicEntryDoorGlassDefinitions = new Dictionary<string, WeltaRia.EntryDoorGlassDefinition>();
+        private Dictionary<NFRCWindow, List<NFRCGroup2>> _NFRCGroupCache;
+        private ManufacturerMeasurementTypes UserType;
+        private Dictionary<int, List<string>> m_oWindowSetToNomenclatures;
+        private Dictionary<string, List<GpsWindowSetMapping>> m_oGpsBackendNameToMappingCache;
+        private NomenclatureMappingRuleList m_oCachedMappingRules;
+        private GrilleQuestionGroup m_oCachedGrilleGroup;
+        private ZALDETIA.CommonLibrary.Brands.BrandList m_lBrands;
+        private int m_iPKVersion;
+        private Hashtable m_ProductGroups;
+        private string privatepath = "";
+        private ParadigmPerformanceList ppl;
+        private Dictionary<int, List<RetailProductCategoryMapping>> m_oRetailProductCategoryCache;
+        private clsQuotation m_oQuote;
+        private NFRCRatingsDynamicTableColumnMappings m_oNFRCRatingsDynamicTableColumnList;
+        private RaptorDBAttributeSchemaVersion m_eRaptorAttributeSchemaVersion;
+        private PricingVersions m_ePricingVersion;
+        private Dictionary<string, Dictionary<Guid, List<EntryDoorGlassDefinition>>> m_dicMainGlassAnswersToEntryDoorGlassDefinitions = new Dictionary<string, Dictionary<Guid, List<EntryDoorGlassDefinition>>>();
+        private string m_sAppMDBPath;
+        private ManufacturerMeasurementTypes m_eUserType;
+        private DateTime m_dtMarkupDate;
+        private bool? m_bIsNomenclatureBrand = null;
+        private bool? m_UsedProductGroupDatesForProductGroupLoading;
+        private IDictionary<string, clsProductGroup> m_ProductGroupsByName;
+        private string sBasePath = "";
+        private string m_sPKCustomSetupChargeName;
+        private string m_sConfiguratorPath;
+        private string m_sConfiguratorImagesRelativePath;
+        private PKDLLInfoByVersionList m_oPKDLLList;
+        private ManufacturerMeasurementTypes m_eBackendType;
+        private bool m_bLookedUpRaptorTwoKeyDBInfo;
+        private bool m_bLookedUpRaptorThreeKeyDBInfo;
+        private LinkedObjectsForProductGroupsFlags m_UsedProductGroupObjectFilterTypes;
+        private bool IsClone { get; set; }
+        private ConfigNameValue cnvList = null;
+        private bool m_NoPkDLLs;
+        private bool m_bInSunRoomConfigurator;
+        private string m_sAppImagesPath;
+        private string m_sAppPath;
+        private string m_sConfiguratorImagesPath;
+        private string m_sPKMDBPath;
+        private string m_sPKPath;
+        private string sAppPath;
+        private string sDataBaseLocation;
+        private MIREVELLibrary libraryobject = null;
+        private bool debugmode = false;
+    }
+}

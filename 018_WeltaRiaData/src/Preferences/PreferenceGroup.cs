@@ -1,0 +1,15 @@
+using System.Collections.Generic;
+
+namespace ZALDETIA.CommonLibrary
+{
+    /// <summary>
+    /// A brand's questions and answers as preference headers (built by the data access for PK testing).
+    /// </summary>
+    public class PreferenceGroup
+    {
+        public int BrandID { get; set; }
+        public string BackendName { get; set; }
+        public string GroupName { get; set; }
+        public List<clsPrefHeader> Headers { get; } = new List<clsPrefHeader>();
+    }
+}

@@ -1,0 +1,12 @@
+namespace ZALDETIA.CommonLibrary
+{
+    /// <summary>
+    /// One answer of a <see cref="clsPrefQuestion"/>; Value is its number as text, or null.
+    /// </summary>
+    public class clsPrefAnswer
+    {
+        public string Name { get; set; }
+        public string Value { get; set; }
+        public bool Visible { get; set; }
+    }
+}

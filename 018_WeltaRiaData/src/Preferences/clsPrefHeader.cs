@@ -1,0 +1,15 @@
+using System.Collections.Generic;
+
+namespace ZALDETIA.CommonLibrary
+{
+    /// <summary>
+    /// One question group of a <see cref="PreferenceGroup"/>.
+    /// </summary>
+    public class clsPrefHeader
+    {
+        public string Name { get; set; }
+        public List<clsPrefQuestion> Questions { get; } = new List<clsPrefQuestion>();
+
+        public void AddQuestion(clsPrefQuestion question) => Questions.Add(question);
+    }
+}
