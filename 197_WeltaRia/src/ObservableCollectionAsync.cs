@@ -36,7 +36,7 @@ namespace WeltaRia
 			}
 
 			// Invoke is synchronous, so the item has been added by the time this returns.
-			m_dispatcher.Invoke((Action)(() => this.Add(item)));
+			m_dispatcher.Invoke((Delegate)(Action)(() => this.Add(item)));
 			
       }
 
@@ -48,7 +48,7 @@ namespace WeltaRia
 			   return;
 			}
 
-			m_dispatcher.Invoke((Action)(() => this.Clear()));
+			m_dispatcher.Invoke((Delegate)(Action)(() => this.Clear()));
 			
       }
 
@@ -65,7 +65,7 @@ namespace WeltaRia
 			// The result of Remove is not captured inside the lambda, so success is inferred by
 			// checking Contains afterwards. If the item appears more than once, this reports
 			// false.
-			m_dispatcher.Invoke((Action)(() => this.Remove(item)));
+			m_dispatcher.Invoke((Delegate)(Action)(() => this.Remove(item)));
 			removed = !this.Items.Contains(item);
 			return removed;
       }
