@@ -1,4 +1,3 @@
-Imports ZALDETIA.Interface
 
 ''' <summary>
 ''' Forwards each configuration step to a shared library class and passes itself so the library

@@ -2,15 +2,12 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Runtime.InteropServices
-Imports ZALDETIA.Framework.Common
 Imports System.Windows.Forms
-Imports ZALDETIA.DataLayer.Interface
 
 Imports System.Object
 Imports System.Collections.ArrayList
 Imports System.Collections.Stack
 
-Imports ZALDETIA.Framework.WindowSet
 
 
 

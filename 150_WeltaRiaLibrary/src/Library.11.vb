@@ -1,14 +1,8 @@
 Option Strict Off
 Option Explicit On
 
-Imports [Interface] = WeltaRia.Interface
-Imports Tools = WeltaRia.Tools
 
 Imports System.Data.OleDb
-Imports ClassLibrary = WeltaRia.ClassLibrary
-Imports CommonLibrary = WeltaRia.CommonLibrary
-Imports DataAccessInterface = WeltaRia.DataAccessInterface
-Imports WindowClassLibrary = WeltaRia.WindowClassLibrary.Library
 Imports System.Math
 
 Partial Public Class Library
@@ -40,7 +34,7 @@ Partial Public Class Library
                         myWindow.Dimensions("Frame Radius").Value = (myWindow.Width - myWindow.Dimensions("Frame Radius Point Offset").Value)
                         myWindow.Dimensions("Frame Short Side").Value = myWindow.Height - myWindow.Dimensions("Frame Radius").Value
                     Case WindowTypes.C_QTRED_RECT_CIRC
-                        If windowset.Facing = FacingTypes.C_FC_LEFT Then
+                        If windowset.Facing = FacingTypes.Left Then
                             ' X-Axis is the distance from the circle center to the window's near
                             ' edge. The center is at the windowset's right edge when facing left.
                             ' For example, set StartX 0, width 48, window StartX 24, width 12
@@ -66,7 +60,7 @@ Partial Public Class Library
             'Mulls
             For Each myMull In windowset.mulls
                 MullPoint = New Mull.Radius()
-                If windowset.Facing() = FacingTypes.C_FC_LEFT Then
+                If windowset.Facing() = FacingTypes.Left Then
                     MullPoint.XCenter = windowset.StartX + windowset.Width
                     MullPoint.YCenter = windowset.StartY + windowset.Dimensions("Overall Frame Short Side").Value
                     MullPoint.MullRadius = windowset.Width
@@ -117,7 +111,7 @@ Partial Public Class Library
                 ' Scales the full hypotenuse to this window's share of the width. For example, a
                 ' 48 x 36 set (hypotenuse 60) and a 12-wide window give 15.
                 myWindow.Dimensions("Frame Head Length").Value = myWindow.Width * Sqrt(Pow(windowset.Width, 2) + Pow(windowset.Height, 2)) / windowset.Width
-                If windowset.Facing() = FacingTypes.C_FC_LEFT Then
+                If windowset.Facing() = FacingTypes.Left Then
                     ' Facing left, the head rises to the right, so the height is taken at the
                     ' window's right edge. For example, a window ending 24 from the set's left
                     ' edge with slope 0.75 gives 18.
@@ -136,7 +130,7 @@ Partial Public Class Library
             For Each myMull In windowset.mulls
                 myMullSlope = New Mull.Slope()
                 myMullSlope.Facing = windowset.Facing()
-                If windowset.Facing() = FacingTypes.C_FC_LEFT Then
+                If windowset.Facing() = FacingTypes.Left Then
                     myMullSlope.ShortSide = TallSideMull + ((myMull.StartX - windowset.StartX) * DimensionSlope)
                     myMullSlope.TallSide = myMullSlope.ShortSide + (myMull.Width * DimensionSlope)
                 Else
@@ -171,7 +165,7 @@ Partial Public Class Library
             DimensionSlope = (windowset.Dimensions("Overall Frame Height").Value - windowset.Dimensions("Overall Frame Short Side").Value) / windowset.Dimensions("Overall Frame Width").Value
             ShortSideMull = windowset.Dimensions("Overall Frame Short Side").Value
             For Each myWindow In windowset.Windows
-                If windowset.Facing() = FacingTypes.C_FC_LEFT Then
+                If windowset.Facing() = FacingTypes.Left Then
                     myWindow.Dimensions("Frame Short Side").Value = ShortSideMull + ((myWindow.StartX - windowset.StartX) * DimensionSlope)
                 Else
                     myWindow.Dimensions("Frame Short Side").Value = ShortSideMull + (((windowset.StartX + windowset.Width) - myWindow.StartX - myWindow.Width) * DimensionSlope)
@@ -185,7 +179,7 @@ Partial Public Class Library
             For Each myMull In windowset.mulls
                 myMullSlope = New Mull.Slope()
                 myMullSlope.Facing = windowset.Facing()
-                If windowset.Facing() = FacingTypes.C_FC_LEFT Then
+                If windowset.Facing() = FacingTypes.Left Then
                     myMullSlope.ShortSide = TallSideMull + ((myMull.StartX - windowset.StartX) * DimensionSlope)
                     myMullSlope.TallSide = myMullSlope.ShortSide + (myMull.Width * DimensionSlope)
                 Else
@@ -201,7 +195,7 @@ Partial Public Class Library
             Next
         End If
     End Sub
-    Public Function GetGlassLocation(ByVal window As Window, ByVal oGlass As ClassLibrary.Glass) As ClassLibrary.Library.Location
+    Public Function GetGlassLocation(ByVal window As Window, ByVal oGlass As Glass) As Library.Location
         Dim i As Integer
         ' With no glass the upper bound is -1, so the arrays are empty, the loops skip, and Full
         ' is returned.
@@ -219,7 +213,7 @@ Partial Public Class Library
         End If
 
         ' Full is returned when there is no parent windowset or no coordinate matches.
-        GetGlassLocation = ClassLibrary.Library.Location.Full
+        GetGlassLocation = Library.Location.Full
 
         If Not window.ParentWindowset Is Nothing Then
             For i = 0 To UBound(GlassYArray)
@@ -228,13 +222,13 @@ Partial Public Class Library
                 If InStr(window.ParentWindowset.Name, "Hung") > 0 Then
                     If GlassYArray(i) = oGlass.StartY Then
                         If i = 0 Then
-                            GetGlassLocation = ClassLibrary.Library.Location.Bottom
+                            GetGlassLocation = Library.Location.Bottom
                             Exit For
                         ElseIf i = 1 And i = UBound(GlassYArray) Then
-                            GetGlassLocation = ClassLibrary.Library.Location.Top
+                            GetGlassLocation = Library.Location.Top
                             Exit For
                         Else
-                            GetGlassLocation = ClassLibrary.Library.Location.Center
+                            GetGlassLocation = Library.Location.Center
                             Exit For
                         End If
                     End If
@@ -244,25 +238,25 @@ Partial Public Class Library
                         ' Full.
                         Select Case i
                             Case 0
-                                GetGlassLocation = ClassLibrary.Library.Location.Left
+                                GetGlassLocation = Library.Location.Left
                             Case 1
                                 Select Case window.glass.Count
                                     Case 2
-                                        GetGlassLocation = ClassLibrary.Library.Location.Right
+                                        GetGlassLocation = Library.Location.Right
                                     Case 3
-                                        GetGlassLocation = ClassLibrary.Library.Location.Center
+                                        GetGlassLocation = Library.Location.Center
                                     Case 4
-                                        GetGlassLocation = ClassLibrary.Library.Location.Left_Center
+                                        GetGlassLocation = Library.Location.Left_Center
                                 End Select
                             Case 2
                                 Select Case window.glass.Count
                                     Case 3
-                                        GetGlassLocation = ClassLibrary.Library.Location.Right
+                                        GetGlassLocation = Library.Location.Right
                                     Case 4
-                                        GetGlassLocation = ClassLibrary.Library.Location.Right_Center
+                                        GetGlassLocation = Library.Location.Right_Center
                                 End Select
                             Case 3
-                                GetGlassLocation = ClassLibrary.Library.Location.Right
+                                GetGlassLocation = Library.Location.Right
                         End Select
                         Exit Function
                     End If

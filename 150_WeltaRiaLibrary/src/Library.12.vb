@@ -1,12 +1,7 @@
 Imports System.Math
-Imports ZALDETIA.DataServicesInterface.WebUsers
 Imports System.Data.SqlClient
-Imports WeltaRia.DataServicesInterface
-Imports ZALDETIA.Services
-Imports ZALDETIA.Services.Interfaces
 
 
-Imports WeltaRia.DataAccessInterface
 
 Imports ZALDETIA.CommonLibrary
 Partial Public Class Library : Inherits VSALibrary
@@ -171,7 +166,7 @@ Partial Public Class Library : Inherits VSALibrary
                         End Select
 
 
-                    Case WindowTypes.Iso
+                    Case WindowTypes.IsoscelesTriangle
                         Select Case oDimension.BackendName
                             Case "Frame Width", "Frame Height", "Frame Radius"
                                 oDimension.Visible = True
@@ -184,7 +179,7 @@ Partial Public Class Library : Inherits VSALibrary
                                 oDimension.Visible = True
                         End Select
 
-                    Case WindowTypes.Circle, WindowTypes.Polygon
+                    Case WindowTypes.FullCircle, WindowTypes.Polygon
                         Select Case oDimension.BackendName
                             Case "Frame Width", "Frame Height"
                                 oDimension.Visible = True
@@ -304,7 +299,7 @@ Partial Public Class Library : Inherits VSALibrary
                         ' Circles and ellipses take every visible field manually. Other shapes
                         ' enter only the frame width and the call fields by hand and derive the
                         ' rest automatically.
-                        Case WindowTypes.Circle, WindowTypes.Ellipse
+                        Case WindowTypes.FullCircle, WindowTypes.Ellipse
                             oDimension.CommonLogicValue = CommonLogicValues.Manual
                         Case Else
                             If oDimension.BackendName = "Frame Width" Or oDimension.BackendName = "Call Width" _

@@ -1,13 +1,8 @@
 Imports System
-Imports [Interface].ParadigmPlus
-Imports [Interface].Catalog
 Imports ZALDETIA.CommonLibrary
-Imports [Interface]
-Imports [Interface].ParadigmPlus.ParadigmPlus
-Imports ZALDETIA.DataAccessInterface.Equipment
 
 Partial Public Class Library
-	Inherits WeltaRia.Library.VSALibrary
+	Inherits VSALibrary
 
 #Region " Library Functions "
 	''' <summary>
@@ -77,7 +72,7 @@ Partial Public Class Library
 		Dim blnMakeVisible As Boolean = False
 
 		If Not IsNothing(oQ) Then
-			If oQ.QuestionType = [Interface].Question.QuestionTypes.SingleChoice Or oQ.QuestionType = [Interface].Question.QuestionTypes.DropDownList Then
+			If oQ.QuestionType = QuestionTypes.MultiChoiceText Or oQ.QuestionType = QuestionTypes.MultiChoiceNumeric Then
 				If IsNothing(oQ.CurrentAnswer) Then
 					blnMakeVisible = True
 				ElseIf oQ.CurrentAnswer.Visible = False Then
@@ -118,7 +113,7 @@ Partial Public Class Library
 		Dim blnMakeVisible As Boolean = False
 
 		If Not IsNothing(oDimension) Then
-			If oDimension.QuestionType = [Interface].Question.QuestionTypes.SingleChoice Or oDimension.QuestionType = [Interface].Question.QuestionTypes.DropDownList Then
+			If oDimension.QuestionType = QuestionTypes.MultiChoiceText Or oDimension.QuestionType = QuestionTypes.MultiChoiceNumeric Then
 				If IsNothing(oDimension.CurrentAnswer) Then
 					blnMakeVisible = True
 				ElseIf oDimension.CurrentAnswer.Visible = False Then
@@ -150,7 +145,7 @@ Partial Public Class Library
 	''' </summary>
 	''' <param name="windowset">The AWindowset to be searched.</param>
 	''' <returns>Returns true if operating is found.</returns>
-	Public Function WSIDHasOperator(ByVal windowset As [Interface].ParadigmPlus.AWindowset) As Boolean
+	Public Function WSIDHasOperator(ByVal windowset As AWindowset) As Boolean
 		' The loop does not stop at the first match. Operating is called on every window in
 		' the set, and the result is True if any call returned True.
 		Dim hasOperator As Boolean = False

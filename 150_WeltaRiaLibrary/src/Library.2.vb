@@ -1,12 +1,6 @@
 Imports System.Reflection
 Imports ZALDETIA.CommonLibrary.Brands
 Imports WeltaRia.Data
-Imports WeltaRia.Drawing
-Imports ZALDETIA.CommonLibrary.Manufacturing
-Imports WeltaRia.DrawingSupport
-Imports ZALDETIA.Laws
-Imports WeltaRia.Interface.Calc
-Imports WeltaRia.CalcEngine
 
 
 Partial Public Class Library
@@ -291,7 +285,7 @@ Partial Public Class Library
             "GetMullingSiteSettings", Params)
     End Sub
 
-    Public Overrides Function GenerateMullingSites(ByVal Params As GenerateMullingSitesParameters) As WeltaRia.Data.MullingSiteList
+    Public Overrides Function GenerateMullingSites(ByVal Params As GenerateMullingSitesParameters) As MullingSiteList
         Return RunPKLibraryClassFunction(PKLib_DimensionLogicLibraryID, PKLib_DimensionLogicLibraryClassName, _
             "GenerateMullingSites", Params)
     End Function
@@ -431,12 +425,12 @@ Partial Public Class Library
             "AfterSunroomCalculateBOM", TargetRoom)
     End Sub
 
-    Public Overrides Function GetAvailableRoomDrawings(ByVal Room As ARoom) As WeltaRia.Data.DrawingSectionList
+    Public Overrides Function GetAvailableRoomDrawings(ByVal Room As ARoom) As DrawingSectionList
         Return RunPKLibraryClassFunction(PKLib_DrawingLogicLibraryID, PKLib_DrawingLogicLibraryClassName, _
             "GetAvailableRoomDrawings", Room)
     End Function
 
-    Public Overrides Sub DrawRoom(ByVal Room As ARoom, ByVal DrawingSection As WeltaRia.Data.DrawingSection)
+    Public Overrides Sub DrawRoom(ByVal Room As ARoom, ByVal DrawingSection As DrawingSection)
         RunPKLibraryClassFunction(PKLib_DrawingLogicLibraryID, PKLib_DrawingLogicLibraryClassName, _
             "DrawRoom", Room, DrawingSection)
     End Sub

@@ -1,7 +1,4 @@
 Imports System
-Imports WeltaRia.Interface
-Imports WeltaRia.CommonLibrary
-Imports WeltaRia.DataAccessInterface
 Imports System.Windows.Forms
 
 Partial Public Class Library
@@ -261,7 +258,7 @@ Partial Public Class Library
                                      New Object() {mull, wg, wset, ds})
     End Sub
 
-    Public Overrides Sub WindowAppliedImageChanged(ByVal SourceWindow As AWindow, ByVal e As Events.AppliedImageChangedEventArgs)
+    Public Overrides Sub WindowAppliedImageChanged(ByVal SourceWindow As AWindow, ByVal e As AppliedImageChangedEventArgs)
         ' The base handler runs before the script, so the script works on whatever the base
         ' handler leaves and acts last. Swapping these two lines would reverse that.
         MyBase.WindowAppliedImageChanged(SourceWindow, e)
@@ -270,7 +267,7 @@ Partial Public Class Library
                                      "WindowAppliedImageChanged", _
                                      New Object() {SourceWindow, e})
     End Sub
-    Public Overrides Sub WindowAppliedImagePathChanged(ByVal SourceWindow As AWindow, ByVal e As Events.AppliedImagePathChangedEventArgs)
+    Public Overrides Sub WindowAppliedImagePathChanged(ByVal SourceWindow As AWindow, ByVal e As AppliedImagePathChangedEventArgs)
         MyBase.WindowAppliedImagePathChanged(SourceWindow, e)
         Me.RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, _
                                      "WindowAppliedImagePathChanged", _
@@ -417,7 +414,7 @@ Partial Public Class Library
     ''' This method only gets called once, and should contain property setting code for ALL
     ''' visual indicators
     ''' </remarks>
-    Public Overrides Sub SetVisualIndicators(ByVal oAWindowGroup As WeltaRia.Interface.AWindowGroup)
+    Public Overrides Sub SetVisualIndicators(ByVal oAWindowGroup As AWindowGroup)
         ' The visual indicator settings go to the dimension logic class. Per the remarks
         ' above, that class must set up all indicators in this one call.
         Me.RunPKLibraryClassFunction(PKLib_DimensionLogicLibraryID, PKLib_DimensionLogicLibraryClassName, _
@@ -603,7 +600,7 @@ Partial Public Class Library
     ''' <param name="SourceDimension"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Overrides Function GetWindowDimensionAttributeValue(ByVal CurrentValue As String, ByVal SourceWindow As WeltaRia.Interface.AWindow, ByVal SourceDimension As WeltaRia.Interface.Dimension) As String
+    Public Overrides Function GetWindowDimensionAttributeValue(ByVal CurrentValue As String, ByVal SourceWindow As AWindow, ByVal SourceDimension As Dimension) As String
         ' CurrentValue is passed in and the script's result is returned in its place. To leave
         ' a value unchanged, the script must return CurrentValue itself, since returning
         ' Nothing throws in ToString. All attribute-value hooks go to the question filtering
@@ -612,44 +609,44 @@ Partial Public Class Library
                                    New Object() {CurrentValue, SourceWindow, SourceDimension}).ToString()
     End Function
 
-    Public Overrides Function GetWindowQuestionAttributeValue(ByVal CurrentValue As String, ByVal SourceWindow As WeltaRia.Interface.AWindow, ByVal SourceQuestion As WeltaRia.Interface.Question) As String
+    Public Overrides Function GetWindowQuestionAttributeValue(ByVal CurrentValue As String, ByVal SourceWindow As AWindow, ByVal SourceQuestion As Question) As String
         Return Me.RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetWindowQuestionAttributeValue", _
                                    New Object() {CurrentValue, SourceWindow, SourceQuestion}).ToString()
     End Function
 
-    Public Overrides Function GetWindowsetDimensionAttributeValue(ByVal CurrentValue As String, ByVal SourceWindowset As WeltaRia.Interface.AWindowset, ByVal SourceDimension As WeltaRia.Interface.Dimension) As String
+    Public Overrides Function GetWindowsetDimensionAttributeValue(ByVal CurrentValue As String, ByVal SourceWindowset As AWindowset, ByVal SourceDimension As Dimension) As String
         Return Me.RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetWindowsetDimensionAttributeValue", _
                                 New Object() {CurrentValue, SourceWindowset, SourceDimension}).ToString()
     End Function
 
-    Public Overrides Function GetWindowCommonDimensionAttributeValue(ByVal CurrentValue As String, ByVal SourceWindows As WeltaRia.Interface.WindowList, ByVal SourceDimension As WeltaRia.Interface.Dimension) As String
+    Public Overrides Function GetWindowCommonDimensionAttributeValue(ByVal CurrentValue As String, ByVal SourceWindows As WindowList, ByVal SourceDimension As Dimension) As String
         Return Me.RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetWindowCommonDimensionAttributeValue", _
                               New Object() {CurrentValue, SourceWindows, SourceDimension}).ToString()
     End Function
 
-    Public Overrides Function GetWindowCommonQuestionAttributeValue(ByVal CurrentValue As String, ByVal SourceWindows As WeltaRia.Interface.WindowList, ByVal SourceQuestion As WeltaRia.Interface.Question) As String
+    Public Overrides Function GetWindowCommonQuestionAttributeValue(ByVal CurrentValue As String, ByVal SourceWindows As WindowList, ByVal SourceQuestion As Question) As String
         Return Me.RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetWindowCommonQuestionAttributeValue", _
                                     New Object() {CurrentValue, SourceWindows, SourceQuestion}).ToString()
     End Function
 
-    Public Overrides Function GetWrappingQuestionAttributeValue(ByVal CurrentValue As String, ByVal MulledGroupIndex As Integer, ByVal SourceQuestion As WeltaRia.Interface.Question) As String
+    Public Overrides Function GetWrappingQuestionAttributeValue(ByVal CurrentValue As String, ByVal MulledGroupIndex As Integer, ByVal SourceQuestion As Question) As String
         ' MulledGroupIndex is boxed as an Integer, so the script parameter must accept an
         ' Integer.
         Return Me.RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetWrappingQuestionAttributeValue", _
                          New Object() {CurrentValue, MulledGroupIndex, SourceQuestion}).ToString()
     End Function
 
-    Public Overrides Function GetMullQuestionAttributeValue(ByVal CurrentValue As String, ByVal SourceMull As WeltaRia.Interface.Mull, ByVal SourceQuestion As WeltaRia.Interface.ExtensibleMullQuestion) As String
+    Public Overrides Function GetMullQuestionAttributeValue(ByVal CurrentValue As String, ByVal SourceMull As Mull, ByVal SourceQuestion As ExtensibleMullQuestion) As String
         Return Me.RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetMullQuestionAttributeValue", _
                                       New Object() {CurrentValue, SourceMull, SourceQuestion}).ToString()
     End Function
 
-    Public Overrides Function GetWindowGroupDimensionAttributeValue(ByVal CurrentValue As String, ByVal SourceWindowGroup As WeltaRia.Interface.AWindowGroup, ByVal SourceDimension As WeltaRia.Interface.Dimension) As String
+    Public Overrides Function GetWindowGroupDimensionAttributeValue(ByVal CurrentValue As String, ByVal SourceWindowGroup As AWindowGroup, ByVal SourceDimension As Dimension) As String
         Return Me.RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetWindowGroupDimensionAttributeValue", _
                                New Object() {CurrentValue, SourceWindowGroup, SourceDimension}).ToString()
     End Function
 
-    Public Overrides Function GetMullValueAttributeValue(ByVal CurrentValue As String, ByVal SourceMull As [Interface].Mull) As String
+    Public Overrides Function GetMullValueAttributeValue(ByVal CurrentValue As String, ByVal SourceMull As Mull) As String
         Return Me.RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetMullValueAttributeValue", _
                                New Object() {CurrentValue, SourceMull}).ToString()
     End Function

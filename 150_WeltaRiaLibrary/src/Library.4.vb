@@ -1,10 +1,5 @@
-Imports [Interface].Windows
 Imports System.Drawing.Printing
-Imports [Interface].Windows.Utilities
 Imports System.Math
-Imports WeltaRia.Libraries.ConfigurableProductLines
-Imports [Interface].Windows.Utilities.TextUtilities
-Imports WeltaRia.Data.BusinessObjects
 
 Partial Public Class Library
     Inherits VSALibrary
@@ -13,7 +8,7 @@ Partial Public Class Library
 
 #End Region
 
-    Public Overrides Function GetWindowDimensionAdditionalAttributes(ByVal SourceWindow As [Interface].Windows.AWindow, ByVal SourceDimension As [Interface].Windows.Dimension) As [Interface].Windows.AdditionalAttribute()
+    Public Overrides Function GetWindowDimensionAdditionalAttributes(ByVal SourceWindow As AWindow, ByVal SourceDimension As Dimension) As AdditionalAttribute()
         ' Each override forwards to a product-line library chosen by ID and class name. The method
         ' is named by string, so that string and the order of the object array must match the
         ' library's signature. The result is cast with CType, so a value of another type throws
@@ -21,39 +16,39 @@ Partial Public Class Library
         Return CType(RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetWindowDimensionAdditionalAttributes", New Object() {SourceWindow, SourceDimension}), AdditionalAttribute())
     End Function
 
-    Public Overrides Function GetWindowQuestionAdditionalAttributes(ByVal SourceWindow As [Interface].Windows.AWindow, ByVal SourceQuestion As [Interface].Windows.Question) As [Interface].Windows.AdditionalAttribute()
+    Public Overrides Function GetWindowQuestionAdditionalAttributes(ByVal SourceWindow As AWindow, ByVal SourceQuestion As Question) As AdditionalAttribute()
         Return CType(RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetWindowQuestionAdditionalAttributes", New Object() {SourceWindow, SourceQuestion}), AdditionalAttribute())
     End Function
 
-    Public Overrides Function GetWindowsetDimensionAdditionalAttributes(ByVal SourceWindowset As [Interface].Windows.AWindowset, ByVal SourceDimension As [Interface].Windows.Dimension) As [Interface].Windows.AdditionalAttribute()
+    Public Overrides Function GetWindowsetDimensionAdditionalAttributes(ByVal SourceWindowset As AWindowset, ByVal SourceDimension As Dimension) As AdditionalAttribute()
         Return CType(RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetWindowsetDimensionAdditionalAttributes", New Object() {SourceWindowset, SourceDimension}), AdditionalAttribute())
     End Function
 
-    Public Overrides Function GetWindowCommonDimensionAdditionalAttributes(ByVal SourceWindows As [Interface].Windows.WindowList, ByVal SourceDimension As [Interface].Windows.Dimension) As [Interface].Windows.AdditionalAttribute()
+    Public Overrides Function GetWindowCommonDimensionAdditionalAttributes(ByVal SourceWindows As WindowList, ByVal SourceDimension As Dimension) As AdditionalAttribute()
         Return CType(RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetWindowCommonDimensionAdditionalAttributes", New Object() {SourceWindows, SourceDimension}), AdditionalAttribute())
     End Function
 
-    Public Overrides Function GetWindowCommonQuestionAdditionalAttributes(ByVal SourceWindows As [Interface].Windows.WindowList, ByVal SourceQuestion As [Interface].Windows.Question) As [Interface].Windows.AdditionalAttribute()
+    Public Overrides Function GetWindowCommonQuestionAdditionalAttributes(ByVal SourceWindows As WindowList, ByVal SourceQuestion As Question) As AdditionalAttribute()
         Return CType(RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetWindowCommonQuestionAdditionalAttributes", New Object() {SourceWindows, SourceQuestion}), AdditionalAttribute())
     End Function
 
-    Public Overrides Function GetWrappingQuestionAdditionalAttributes(ByVal MulledGroupIndex As Integer, ByVal SourceQuestion As [Interface].Windows.Question) As [Interface].Windows.AdditionalAttribute()
+    Public Overrides Function GetWrappingQuestionAdditionalAttributes(ByVal MulledGroupIndex As Integer, ByVal SourceQuestion As Question) As AdditionalAttribute()
         Return CType(RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetWrappingQuestionAdditionalAttributes", New Object() {MulledGroupIndex, SourceQuestion}), AdditionalAttribute())
     End Function
 
-    Public Overrides Function GetMullQuestionAdditionalAttributes(SourceMull As WeltaRia.Data.BusinessObjects.Mull, SourceQuestion As ExtensibleMullQuestion) As AdditionalAttribute()
+    Public Overrides Function GetMullQuestionAdditionalAttributes(SourceMull As Mull, SourceQuestion As ExtensibleMullQuestion) As AdditionalAttribute()
         Return CType(RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetMullQuestionAdditionalAttributes", New Object() {SourceMull, SourceQuestion}), AdditionalAttribute())
     End Function
 
-    Public Overrides Function GetWindowGroupDimensionAdditionalAttributes(ByVal SourceWindowGroup As [Interface].Windows.AWindowGroup, ByVal SourceDimension As [Interface].Windows.Dimension) As [Interface].Windows.AdditionalAttribute()
+    Public Overrides Function GetWindowGroupDimensionAdditionalAttributes(ByVal SourceWindowGroup As AWindowGroup, ByVal SourceDimension As Dimension) As AdditionalAttribute()
         Return CType(RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetWindowGroupDimensionAdditionalAttributes", New Object() {SourceWindowGroup, SourceDimension}), AdditionalAttribute())
     End Function
 
-    Public Overrides Function GetMullValueAdditionalAttributes(ByVal SourceMull As [Interface].Windows.Mull) As [Interface].Windows.AdditionalAttribute()
+    Public Overrides Function GetMullValueAdditionalAttributes(ByVal SourceMull As Mull) As AdditionalAttribute()
         Return CType(RunPKLibraryClassFunction(PKLib_QuestionFilteringLibraryID, PKLib_QuestionFilteringLibraryClassName, "GetMullValueAdditionalAttributes", New Object() {SourceMull}), AdditionalAttribute())
     End Function
 
-    Public Overrides Function GetPerformanceRatingDefinitions(ByVal WindowGroup As [Interface].Windows.AWindowGroup) As [Interface].Windows.PerformanceRatingDefinitionList
+    Public Overrides Function GetPerformanceRatingDefinitions(ByVal WindowGroup As AWindowGroup) As PerformanceRatingDefinitionList
         ' Performance ratings are routed to the description library, not the question filtering
         ' library used by the methods above.
         Return CType(RunPKLibraryClassFunction(PKLib_DescriptionLibraryID, PKLib_DescriptionLibraryClassName, "GetPerformanceRatingDefinitions", New Object() {WindowGroup}), PerformanceRatingDefinitionList)
@@ -69,7 +64,7 @@ Partial Public Class Library
 
 #Region " Calculations: Pricing and Descriptions "
 
-    Public Overrides Function CalculateArea(ByVal common As [Interface].Windows.MIREVELCommon, unit As [Interface].Windows.AWindow, glass As [Interface].Windows.Glass, dimset As [Interface].Windows.PricingVariableDimensions, ByVal PreRoundDir As WeltaRia.Data.BusinessObjects.RoundingDirectionsApplication, ByVal PreRoundPrecision As Single, ByVal PostRoundDir As WeltaRia.Data.BusinessObjects.RoundingDirectionsApplication, ByVal PostRoundPrecision As Single) As Single
+    Public Overrides Function CalculateArea(ByVal common As MIREVELCommon, unit As AWindow, glass As Glass, dimset As PricingVariableDimensions, ByVal PreRoundDir As RoundingDirectionsApplication, ByVal PreRoundPrecision As Single, ByVal PostRoundDir As RoundingDirectionsApplication, ByVal PostRoundPrecision As Single) As Single
         ' The library method called has a different name from this override, with
         ' WithSpecifiedCommon added. Renaming either side breaks the call, which surfaces only at
         ' run time.
@@ -77,17 +72,17 @@ Partial Public Class Library
                                                                              PreRoundDir, PreRoundPrecision, _
                                                                              PostRoundDir, PostRoundPrecision}), Single)
     End Function
-    Public Overrides Function CalculateUnitedInch(ByVal common As [Interface].Windows.MIREVELCommon, unit As [Interface].Windows.AWindow, glass As [Interface].Windows.Glass, dimset As [Interface].Windows.PricingVariableDimensions, ByVal PreRoundDir As WeltaRia.Data.BusinessObjects.RoundingDirectionsApplication, ByVal PreRoundPrecision As Single, ByVal PostRoundDir As WeltaRia.Data.BusinessObjects.RoundingDirectionsApplication, ByVal PostRoundPrecision As Single) As Single
+    Public Overrides Function CalculateUnitedInch(ByVal common As MIREVELCommon, unit As AWindow, glass As Glass, dimset As PricingVariableDimensions, ByVal PreRoundDir As RoundingDirectionsApplication, ByVal PreRoundPrecision As Single, ByVal PostRoundDir As RoundingDirectionsApplication, ByVal PostRoundPrecision As Single) As Single
         Return CType(RunPKLibraryClassFunction(PKLib_PricingLibraryID, PKLib_PricingLibraryClassName, "CalculateUnitedInchWithSpecifiedCommon", New Object() {common, unit, glass, dimset, _
                                                                              PreRoundDir, PreRoundPrecision, _
                                                                              PostRoundDir, PostRoundPrecision}), Single)
     End Function
-    Public Overrides Function CalculateDiagonal(ByVal common As [Interface].Windows.MIREVELCommon, unit As [Interface].Windows.AWindow, glass As [Interface].Windows.Glass, dimset As [Interface].Windows.PricingVariableDimensions, ByVal PreRoundDir As WeltaRia.Data.BusinessObjects.RoundingDirectionsApplication, ByVal PreRoundPrecision As Single, ByVal PostRoundDir As WeltaRia.Data.BusinessObjects.RoundingDirectionsApplication, ByVal PostRoundPrecision As Single) As Single
+    Public Overrides Function CalculateDiagonal(ByVal common As MIREVELCommon, unit As AWindow, glass As Glass, dimset As PricingVariableDimensions, ByVal PreRoundDir As RoundingDirectionsApplication, ByVal PreRoundPrecision As Single, ByVal PostRoundDir As RoundingDirectionsApplication, ByVal PostRoundPrecision As Single) As Single
         Return CType(RunPKLibraryClassFunction(PKLib_PricingLibraryID, PKLib_PricingLibraryClassName, "CalculateDiagonalWithSpecifiedCommon", New Object() {common, unit, glass, dimset, _
                                                                              PreRoundDir, PreRoundPrecision, _
                                                                              PostRoundDir, PostRoundPrecision}), Single)
     End Function
-    Public Overrides Function CalculateRadiusUnitedInch(ByVal common As [Interface].Windows.MIREVELCommon, unit As [Interface].Windows.AWindow, glass As [Interface].Windows.Glass, dimset As [Interface].Windows.PricingVariableDimensions, ByVal PreRoundDir As WeltaRia.Data.BusinessObjects.RoundingDirectionsApplication, ByVal PreRoundPrecision As Single, ByVal PostRoundDir As WeltaRia.Data.BusinessObjects.RoundingDirectionsApplication, ByVal PostRoundPrecision As Single) As Single
+    Public Overrides Function CalculateRadiusUnitedInch(ByVal common As MIREVELCommon, unit As AWindow, glass As Glass, dimset As PricingVariableDimensions, ByVal PreRoundDir As RoundingDirectionsApplication, ByVal PreRoundPrecision As Single, ByVal PostRoundDir As RoundingDirectionsApplication, ByVal PostRoundPrecision As Single) As Single
         Return CType(RunPKLibraryClassFunction(PKLib_PricingLibraryID, PKLib_PricingLibraryClassName, "CalculateRadiusUnitedInchWithSpecifiedCommon", New Object() {common, unit, glass, dimset, _
                                                                              PreRoundDir, PreRoundPrecision, _
                                                                              PostRoundDir, PostRoundPrecision}), Single)
@@ -95,7 +90,7 @@ Partial Public Class Library
     ''' <summary>
     ''' BackendName is passed last, after the rounding arguments. The library expects this order.
     ''' </summary>
-    Public Overrides Function CalculateOtherPricingVariable(ByVal common As [Interface].Windows.MIREVELCommon, unit As [Interface].Windows.AWindow, glass As [Interface].Windows.Glass, dimset As [Interface].Windows.PricingVariableDimensions, ByVal PreRoundDir As WeltaRia.Data.BusinessObjects.RoundingDirectionsApplication, ByVal PreRoundPrecision As Single, ByVal PostRoundDir As WeltaRia.Data.BusinessObjects.RoundingDirectionsApplication, ByVal PostRoundPrecision As Single, ByVal BackendName As String) As Single
+    Public Overrides Function CalculateOtherPricingVariable(ByVal common As MIREVELCommon, unit As AWindow, glass As Glass, dimset As PricingVariableDimensions, ByVal PreRoundDir As RoundingDirectionsApplication, ByVal PreRoundPrecision As Single, ByVal PostRoundDir As RoundingDirectionsApplication, ByVal PostRoundPrecision As Single, ByVal BackendName As String) As Single
         Return CType(RunPKLibraryClassFunction(PKLib_PricingLibraryID, PKLib_PricingLibraryClassName, "CalculateOtherPricingVariableWithSpecifiedCommon", New Object() {common, unit, glass, dimset, _
                                                                              PreRoundDir, PreRoundPrecision, _
                                                                              PostRoundDir, PostRoundPrecision, BackendName}), Single)
@@ -431,40 +426,40 @@ Partial Public Class Library
         End If
 
     End Function
-    Public Overrides Function GetNumberOfLites(ByVal unit As [Interface].Windows.AWindow, ByVal glass As [Interface].Windows.Glass) As Single
+    Public Overrides Function GetNumberOfLites(ByVal unit As AWindow, ByVal glass As Glass) As Single
         ' The library method name ends in ForApp, unlike the override name. The same pattern
         ' applies to the lite-count methods that follow.
         Return CType(RunPKLibraryClassFunction(PKLib_PricingLibraryID, PKLib_PricingLibraryClassName, "GetNumberOfLitesForApp", New Object() {unit, glass}), Single)
     End Function
 
-    Public Overrides Function GetNumberOfLitesRectangle(ByVal unit As [Interface].Windows.AWindow, ByVal glass As [Interface].Windows.Glass) As Single
+    Public Overrides Function GetNumberOfLitesRectangle(ByVal unit As AWindow, ByVal glass As Glass) As Single
         Return CType(RunPKLibraryClassFunction(PKLib_PricingLibraryID, PKLib_PricingLibraryClassName, "GetNumberOfLitesRectangleForApp", New Object() {unit, glass}), Single)
     End Function
 
-    Public Overrides Function GetNumberOfLitesRadius(ByVal unit As [Interface].Windows.AWindow, ByVal glass As [Interface].Windows.Glass) As Single
+    Public Overrides Function GetNumberOfLitesRadius(ByVal unit As AWindow, ByVal glass As Glass) As Single
         Return CType(RunPKLibraryClassFunction(PKLib_PricingLibraryID, PKLib_PricingLibraryClassName, "GetNumberOfLitesRadiusForApp", New Object() {unit, glass}), Single)
     End Function
 
-    Public Overrides Function GetNumberOfLitesSpoke(ByVal unit As [Interface].Windows.AWindow, ByVal glass As [Interface].Windows.Glass) As Single
+    Public Overrides Function GetNumberOfLitesSpoke(ByVal unit As AWindow, ByVal glass As Glass) As Single
         Return CType(RunPKLibraryClassFunction(PKLib_PricingLibraryID, PKLib_PricingLibraryClassName, "GetNumberOfLitesSpokeForApp", New Object() {unit, glass}), Single)
     End Function
 
-    Public Overrides Function GetNumberOfLitesSpider(ByVal unit As [Interface].Windows.AWindow, ByVal glass As [Interface].Windows.Glass) As Single
+    Public Overrides Function GetNumberOfLitesSpider(ByVal unit As AWindow, ByVal glass As Glass) As Single
         Return CType(RunPKLibraryClassFunction(PKLib_PricingLibraryID, PKLib_PricingLibraryClassName, "GetNumberOfLitesSpiderForApp", New Object() {unit, glass}), Single)
     End Function
 
-    Public Overrides Function GetNumberOfLitesGothic(ByVal unit As [Interface].Windows.AWindow, ByVal glass As [Interface].Windows.Glass) As Single
+    Public Overrides Function GetNumberOfLitesGothic(ByVal unit As AWindow, ByVal glass As Glass) As Single
         Return CType(RunPKLibraryClassFunction(PKLib_PricingLibraryID, PKLib_PricingLibraryClassName, "GetNumberOfLitesGothicForApp", New Object() {unit, glass}), Single)
     End Function
 
-    Public Overrides Function DimensionalLookup(ByVal common As [Interface].Windows.MIREVELCommon, ByVal unit As [Interface].Windows.AWindow, ByVal glass As [Interface].Windows.Glass, ByVal dimset As [Interface].Windows.PricingVariableDimensions, ByVal BestFit As Boolean, ByVal RoundFirst As WeltaRia.Data.RoundFirst, ByVal PriceCode As String, ByVal PriceGroupID As Integer, ByVal PriceBookID As Integer, ByVal DataAccess As WeltaRia.Data.IDataAccess) As Single
+    Public Overrides Function DimensionalLookup(ByVal common As MIREVELCommon, ByVal unit As AWindow, ByVal glass As Glass, ByVal dimset As PricingVariableDimensions, ByVal BestFit As Boolean, ByVal RoundFirst As WeltaRia.Data.RoundFirst, ByVal PriceCode As String, ByVal PriceGroupID As Integer, ByVal PriceBookID As Integer, ByVal DataAccess As WeltaRia.Data.IDataAccess) As Single
         Return CType(RunPKLibraryClassFunction(PKLib_PricingLibraryID, PKLib_PricingLibraryClassName, "DimensionalLookupWithSpecifiedCommon", New Object() {common, unit, glass, dimset, _
                                                                              BestFit, RoundFirst, _
                                                                              PriceCode, PriceGroupID, _
                                                                              PriceBookID, DataAccess}), Single)
     End Function
 
-    Public Overrides Function GetGlassName(ByVal Unit As [Interface].Windows.AWindow, ByVal glass As [Interface].Windows.Glass) As String
+    Public Overrides Function GetGlassName(ByVal Unit As AWindow, ByVal glass As Glass) As String
         Return CType(RunPKLibraryClassFunction(PKLib_PricingLibraryID, PKLib_PricingLibraryClassName, "GetGlassName", New Object() {Unit, glass}), String)
     End Function
     Public Overrides Function GetMullsToPrice(common As MIREVELCommon) As MullList

@@ -1,12 +1,5 @@
 #Region "Imports statements"
 
-Imports ZALDETIA.Contracts
-Imports ZALDETIA.DataLayer
-Imports ZALDETIA.Services.Data
-Imports ZALDETIA.Services.Data.Upgrades
-Imports ZALDETIA.Foundation
-Imports ZALDETIA.BusinessLayer
-Imports ZALDETIA.BusinessLayer.Requirements
 
 #End Region
 

@@ -1,8 +1,5 @@
 Imports System.Math
-Imports ZALDETIA.Templates.TemplateLibrary
-Imports ZALDETIA.Language
 Imports ZALDETIA.CommonLibrary
-Imports ZALDETIA.DataServices
 
 Partial Public Class Library
     Inherits VSALibrary

@@ -1,11 +1,7 @@
 Imports System.Math
 Imports System.IO.Path
-Imports WeltaRia.Interface
 Imports ZALDETIA.CommonLibrary
-Imports ZALDETIA.WindowClassLibrary
-Imports ZALDETIA.ClassLibrary
 
-Imports ZALDETIA.DataAccessInterface
 
 Partial Public Class Library
 	Inherits VSALibrary
@@ -366,7 +362,7 @@ Partial Public Class Library
 			Case "Overall Frame Height"
 #Region "DimensionChangeLogicHalfRoundAboveSpringline:"
 				If windowset.Dimensions("Overall Frame Height").Value > windowset.Dimensions("Overall Frame Width").Value / 2 Then
-					If windowset.Windows(0).WindowType = WindowTypes.Half_Round Then
+					If windowset.Windows(0).WindowType = WindowTypes.HalfRound Then
 						' Half-round panes measure the arc across the width minus the first mull
 						' and two radius point offsets. For W = 50, mull 2 and offset 1 the arc
 						' height is (50 - 2 - 2)/2 = 23. At least one mull must exist here.
@@ -384,7 +380,7 @@ Partial Public Class Library
 			Case "Overall Frame Short Side"
 #Region "DimensionChangeLogicHalfRoundAboveSpringline:"
 				If windowset.Dimensions("Overall Frame Width").Value > 0 Then
-					If windowset.Windows(0).WindowType = WindowTypes.Half_Round Then
+					If windowset.Windows(0).WindowType = WindowTypes.HalfRound Then
 						windowset.Dimensions("Overall Frame Height").Value = windowset.Dimensions("Overall Frame Short Side").Value + (windowset.Dimensions("Overall Frame Width").Value - windowset.mulls(0).Width - 2 * windowset.Windows(0).Dimensions("Frame Radius Point Offset").Value) / 2
 
 					Else

@@ -4,11 +4,6 @@ Imports System.Runtime.InteropServices
 Imports System.Convert
 
 Imports WeltaRia
-Imports WeltaRia.CommonLibrary
-Imports WeltaRia.[Interface]
-Imports WeltaRia.DataAccess
-Imports WeltaRia.ClassLibrary
-Imports WeltaRia.WindowClassLibrary
 
 Partial Public Class Library
     Inherits VSALibrary
@@ -25,7 +20,7 @@ Partial Public Class Library
     ''' <param name="OldDimension">The dimension that user just changed, but with the old value</param>
     ''' <param name="windowset">Active Windowset</param>
     ''' 
-    Public Sub DimensionChangeLogicPentagon(ByVal NewDimension As WeltaRia.ClassLibrary.Dimension, ByVal OldDimension As WeltaRia.ClassLibrary.Dimension, ByVal windowset As WeltaRia.DBCabinet.AWindowset)
+    Public Sub DimensionChangeLogicPentagon(ByVal NewDimension As Dimension, ByVal OldDimension As Dimension, ByVal windowset As AWindowset)
         'Here, we are changing the height of the windowset and we want the short side of the pentagon (also the 
         'roof pitch, if it has one) to change, according to the ratio rule, if Overal Frame Width stays the same
         '(ie, if rectangle stays the same size) 
@@ -243,7 +238,7 @@ Partial Public Class Library
     ''' <param name="NewDimension">The value the dimension has changed to.</param>
     ''' <param name="OldDimension">The dimension that was changed but holding the old value</param>
     ''' <param name="windowset">Active Windowset</param>
-    Public Sub DimensionChangeLogicOctagon(ByVal NewDimension As WeltaRia.ClassLibrary.Dimension, ByVal OldDimension As WeltaRia.ClassLibrary.Dimension, ByVal windowset As WeltaRia.DBCabinet.AWindowset)
+    Public Sub DimensionChangeLogicOctagon(ByVal NewDimension As Dimension, ByVal OldDimension As Dimension, ByVal windowset As AWindowset)
 
         ' Any edit of zero or less is refused, whichever dimension it is.
         If NewDimension.Value <= 0 Then
@@ -264,7 +259,7 @@ Partial Public Class Library
     ''' Quarter ellipse: keeps the minor radius in step with width, height and the frame radius
     ''' point offset, and no smaller than the smallest min minor radius of its windows.
     ''' </summary>
-    Public Sub DimensionChangeLogicQuarterEllipse(ByVal NewDimension As WeltaRia.ClassLibrary.Dimension, ByVal OldDimension As WeltaRia.ClassLibrary.Dimension, ByVal windowset As WeltaRia.DBCabinet.AWindowset)
+    Public Sub DimensionChangeLogicQuarterEllipse(ByVal NewDimension As Dimension, ByVal OldDimension As Dimension, ByVal windowset As AWindowset)
         Dim SmallestRadius As Single
         Dim win As Window
         Dim FramePointOffset As Single
@@ -326,7 +321,7 @@ Partial Public Class Library
     ''' Quarter ellipse above springline: the minor radius follows width, height and short side,
     ''' and the short side must stay below the height.
     ''' </summary>
-    Public Sub DimensionChangeLogicQuarterEllipseAboveSpringline(ByVal NewDimension As WeltaRia.ClassLibrary.Dimension, ByVal OldDimension As WeltaRia.ClassLibrary.Dimension, ByVal windowset As WeltaRia.DBCabinet.AWindowset)
+    Public Sub DimensionChangeLogicQuarterEllipseAboveSpringline(ByVal NewDimension As Dimension, ByVal OldDimension As Dimension, ByVal windowset As AWindowset)
         Dim SmallestRadius As Single
         Dim win As Window
         Dim RectangularPortionHeight As Double
@@ -417,7 +412,7 @@ Partial Public Class Library
     ''' Quarter eyebrow: sets the lock state of radius and height, checks the edit, then gives
     ''' every window the windowset height.
     ''' </summary>
-    Public Sub DimensionChangeLogicQuarterEyebrow(ByVal NewDimension As WeltaRia.ClassLibrary.Dimension, ByVal OldDimension As WeltaRia.ClassLibrary.Dimension, ByVal windowset As WeltaRia.DBCabinet.AWindowset)
+    Public Sub DimensionChangeLogicQuarterEyebrow(ByVal NewDimension As Dimension, ByVal OldDimension As Dimension, ByVal windowset As AWindowset)
         Dim SinglePerimeterWithCallwidth As Boolean
         Dim win As Window
         Dim MinimumRadius As Single
@@ -471,7 +466,7 @@ Partial Public Class Library
     ''' Quarter eyebrow above springline: the arc rise is Height minus Short Side, and radius,
     ''' short side and height are kept in step with it.
     ''' </summary>
-    Public Sub DimensionChangeLogicQuarterEyebrowAboveSpringline(ByVal NewDimension As WeltaRia.ClassLibrary.Dimension, ByVal OldDimension As WeltaRia.ClassLibrary.Dimension, ByVal windowset As WeltaRia.DBCabinet.AWindowset)
+    Public Sub DimensionChangeLogicQuarterEyebrowAboveSpringline(ByVal NewDimension As Dimension, ByVal OldDimension As Dimension, ByVal windowset As AWindowset)
         Dim shortsidelength As Single
         Dim SinglePerimeterWithCallwidth As Boolean
         Dim win As Window
@@ -614,7 +609,7 @@ Partial Public Class Library
     ''' Width. With one window wide, the first window's Frame Radius Point Offset is taken off
     ''' the width.
     ''' </summary>
-    Public Sub DimensionChangeLogicQuarterRoundAboveSpringline(ByVal NewDimension As WeltaRia.ClassLibrary.Dimension, ByVal OldDimension As WeltaRia.ClassLibrary.Dimension, ByVal windowset As WeltaRia.DBCabinet.AWindowset)
+    Public Sub DimensionChangeLogicQuarterRoundAboveSpringline(ByVal NewDimension As Dimension, ByVal OldDimension As Dimension, ByVal windowset As AWindowset)
         Dim win As Window
 
         'determine the window perimeter given the 3 known vairables and the available short side

@@ -1,4 +1,3 @@
-Imports WeltaRia.Interface
 Imports System.Math
 
 Partial Public Class Library
@@ -828,7 +827,7 @@ Partial Public Class Library
                         End If
 
                     Else
-                        window.WindowType = WindowTypes.Rectangular
+                        window.WindowType = WindowTypes.Rectangle
 
                     End If
 
@@ -849,7 +848,7 @@ Partial Public Class Library
 
                     Else
 
-                        window.WindowType = WindowTypes.Rectangular
+                        window.WindowType = WindowTypes.Rectangle
 
                     End If
 
@@ -908,7 +907,7 @@ Partial Public Class Library
                            = Atan(windowOffset / (windowset.Dimensions("Overall Frame Width").Value - _
                                                   windowset.Dimensions("Overall Frame Head Length").Value))
 
-                    Case WindowTypes.Rectangular
+                    Case WindowTypes.Rectangle
 
                         window.Height = windowset.Height
 

@@ -1,13 +1,7 @@
 Option Strict Off
 Option Explicit On 
 
-Imports ZALDETIA.DataLayer
-Imports ZALDETIA.BusinessLayer
-Imports WeltaRia.Interface
 Imports System.Drawing
-Imports ZALDETIA.WindowClassLibrary
-Imports ZALDETIA.WorkOrderLibrary
-Imports WeltaRia.Core
 Partial Public Class Library : Inherits VSALibrary
 #Region "Catalog"
 
@@ -308,7 +302,7 @@ Partial Public Class Library : Inherits VSALibrary
                         win.Dimensions("Frame Radius").Value = windowset.Width / 2
                         ' Example: set width 60 and window width 20 give sqrt(900 - 100) = 28.28.
                         win.Dimensions("Frame Short Side").Value = Math.Sqrt(((windowset.Width / 2) ^ 2) - (win.Width / 2) ^ 2) - win.Dimensions("Frame Y-Axis").Value
-                    Case WindowTypes.Half_Round
+                    Case WindowTypes.HalfRound
                         win.Dimensions("Frame Width").Value = windowset.Width
                         win.Dimensions("Frame Height").Value = windowset.Width / 2 + win.Dimensions("Frame Radius Point Offset").Value
                         win.Dimensions("Frame Radius").Value = windowset.Width / 2
@@ -406,7 +400,7 @@ Partial Public Class Library : Inherits VSALibrary
         If windowset.Width > 0 And windowset.Height > 0 Then
             For Each win In windowset.Windows
                 Select Case win.WindowType
-                    Case WindowTypes.Fixed_Rectangle
+                    Case WindowTypes.Rectangle
                         win.Dimensions("Frame Height").Value = windowset.Height
                         win.Dimensions("Frame Short Side").Value = windowset.Height - windowset.Width / 2
                         win.Dimensions("Frame Radius").Value = windowset.Width / 2

@@ -71,7 +71,7 @@ Partial Public Class Library
                         ws.Dimensions("Frame Major Angle").Value = CSng(System.Math.Atan((ws.Height - frp - ws.Dimensions("Frame Minor Radius").Value) / _
                                         (ws.Width / 2 - ws.Dimensions("Frame Minor Radius").Value)) * 2)
                         ws.Dimensions("Frame Minor Angle").Value = CSng(Math.PI / 2 - ws.Dimensions("Frame Major Angle").Value)
-                    Case WindowTypes.HalfCircle
+                    Case WindowTypes.HalfRound
                         ws.Dimensions("Frame Radius").Value = windowset.Dimensions("Overall Frame Major Radius").Value 'Set the frame radius to the overall frame major radius.
                         ws.Dimensions("Frame Y-Axis").Value = ws.Dimensions("Frame Radius").Value - windowset.Height                   'Make the frame y-axis equal to the frame radius less the window set height.
                         ws.Dimensions("Frame Height").Value = windowset.Height                                                      'Make the window height equal to the window set height.
@@ -155,13 +155,13 @@ Partial Public Class Library
             'Move and Reshape any mulls
             '----------------------------------------------------
 
-            Dim Mull As Mibevex.CAD.WeltaRia.Mull
-            Dim R As Mibevex.CAD.WeltaRia.Mull.Radius
+            Dim Mull As Mull
+            Dim R As Mull.Radius
             ' Each mull becomes an arc of the major circle. Its centre is at the set's horizontal
             ' middle and at StartY + H - R, so the top of the circle lands on StartY + H, the top
             ' of the set.
             For Each Mull In windowset.mulls
-                R = New Mibevex.CAD.WeltaRia.Mull.Radius                                                                     'Create a radius object.
+                R = New Mull.Radius                                                                     'Create a radius object.
                 R.XCenter = windowset.StartX + CSng(windowset.Width / 2)                                                            'Set the mull x-center point to half the window set width.
                 R.YCenter = CSng(windowset.StartY + windowset.Height - windowset.Dimensions("Overall Frame Major Radius").Value)    'Set the mull y-center point to the major radius less the window height.
                 R.MullRadius = windowset.Dimensions("Overall Frame Major Radius").Value                                             'Set the mull radius to the major radius.
@@ -194,7 +194,7 @@ Partial Public Class Library
         Else
             ' When width or height is not positive, the windows keep their old dimensions and the
             ' mulls are flattened to zero height.
-            Dim Mull As Mibevex.CAD.WeltaRia.Mull
+            Dim Mull As Mull
             For Each Mull In windowset.mulls
                 Mull.Height = 0                                                                                                     'Set the mull height to 0 to make the mull disappear.
             Next
@@ -276,10 +276,10 @@ Partial Public Class Library
             'Move and reshape any mulls
             '********************************************************************
 
-            Dim Mull As Mibevex.CAD.WeltaRia.Mull
-            Dim R As Mibevex.CAD.WeltaRia.Mull.Radius
+            Dim Mull As Mull
+            Dim R As Mull.Radius
             For Each Mull In windowset.mulls
-                R = New Mibevex.CAD.WeltaRia.Mull.Radius                                                                     'Create a radius object.
+                R = New Mull.Radius                                                                     'Create a radius object.
                 R.XCenter = windowset.StartX + CSng(windowset.Width / 2)                                                            'Set the mull x-center point to half the window set width.
                 R.YCenter = CSng(windowset.StartY + windowset.Height - windowset.Dimensions("Overall Frame Major Radius").Value)    'Set the mull y-center point to the major radius less the window height.
                 R.MullRadius = windowset.Dimensions("Overall Frame Major Radius").Value                                             'Set the mull radius to the major radius.
@@ -303,7 +303,7 @@ Partial Public Class Library
 
         Else                                                                                                                        'The width of the window set is too small.
 
-            Dim Mull As Mibevex.CAD.WeltaRia.Mull
+            Dim Mull As Mull
             For Each Mull In windowset.mulls
                 Mull.Height = 0                                                                                                     'Set the mull height to 0 to make the mull disappear.
             Next
@@ -344,7 +344,7 @@ Partial Public Class Library
                         ws.Dimensions("Frame X-Axis").Value = windowset.Width / 2 - ws.Width                                        'Set the frame x-axis to 1/2 the window set width minus the window width.
                         ws.Dimensions("Frame Height").Value = CSng(Math.Sqrt(Math.Pow(CDbl(ws.Dimensions("Frame Radius").Value), 2) - _
                                     Math.Pow(CDbl(ws.Dimensions("Frame X-Axis").Value), 2)) - ws.Dimensions("Frame Y-Axis").Value)  'Set the frame height to the sqrt of (radius ^2 - x-axis ^2) less the frame y-axis.
-                    Case WindowTypes.HalfCircle
+                    Case WindowTypes.HalfRound
                         ws.Dimensions("Frame X-Axis").Value = ws.Width / 2                                                          'Set the frame x-axis to 1/2 the window width.
                         ws.Dimensions("Frame Height").Value = windowset.Height                                                      'Set the frame height to the window set height.
                         ws.Dimensions("Frame Short Side").Value = CSng(Math.Sqrt(Math.Pow(CDbl(ws.Dimensions("Frame Radius").Value), 2) - _
@@ -372,9 +372,9 @@ Partial Public Class Library
             'Move and Reshape any mulls
             '----------------------------------------------------
 
-            Dim mull As Mibevex.CAD.WeltaRia.Mull
+            Dim mull As Mull
             For Each mull In windowset.mulls
-                Dim R As New Mibevex.CAD.WeltaRia.Mull.Radius                                                                'Create a radius object.
+                Dim R As New Mull.Radius                                                                'Create a radius object.
                 R.XCenter = windowset.StartX + windowset.Width / 2                                                                  'Set the x-center to the window set center.
                 ' Every window's Y-axis was just set to R - H, so reading Windows(0) puts the
                 ' centre at StartY + H - R, as for the ellipse arcs. The set must hold a window
@@ -400,7 +400,7 @@ Partial Public Class Library
             Next
         Else                                                                                                                        'A window and a window set height were not calculated.
 
-            Dim mull As Mibevex.CAD.WeltaRia.Mull
+            Dim mull As Mull
             For Each mull In windowset.mulls
                 mull.Height = 0                                                                                                     'Set the height of the mull to 0 to make the mull disappear.
             Next
@@ -454,7 +454,7 @@ Partial Public Class Library
                 ws.Dimensions("Frame Radius").Value = windowset.Dimensions("Overall Frame Radius").Value                            'Set the window radius to the overall frame radius.
                 ws.Dimensions("Frame Y-Axis").Value = ws.Dimensions("Frame Radius").Value - windowset.Height                        'Set the frame y-axis to the frame radius less the height
                 Select Case ws.WindowType
-                    Case WindowTypes.HalfCircle
+                    Case WindowTypes.HalfRound
                         ws.Dimensions("Frame Height").Value = windowset.Height                                                      'Set the frame height to the window set height.
                         ws.Dimensions("Frame X-Axis").Value = ws.Width / 2                                                          'Set the frame x-axis to 1/2 the window width.
                         ws.Dimensions("Frame Short Side").Value = CSng(Math.Sqrt(Math.Pow(CDbl(ws.Dimensions("Frame Radius").Value), 2) - _
@@ -476,9 +476,9 @@ Partial Public Class Library
             'Move and Reshape any mulls
             '----------------------------------------------------
 
-            Dim mull As Mibevex.CAD.WeltaRia.Mull
+            Dim mull As Mull
             For Each mull In windowset.mulls
-                Dim R As New Mibevex.CAD.WeltaRia.Mull.Radius                                                                'Create a new radius object.
+                Dim R As New Mull.Radius                                                                'Create a new radius object.
                 R.XCenter = windowset.StartX + windowset.Width / 2                                                                  'Set the radius center x point to 1/2 the window set width.
                 ' This is the same centre as in FillEyebrow: StartY - (R - H).
                 R.YCenter = windowset.StartY - windowset.Windows(0).Dimensions("Frame Y-Axis").Value                                'Set the radius center y point to the start y point of the window set less the y-axis of the window.
@@ -503,7 +503,7 @@ Partial Public Class Library
 
         Else                                                                                                                        'The window was not calculated..
 
-            Dim mull As Mibevex.CAD.WeltaRia.Mull
+            Dim mull As Mull
             For Each mull In windowset.mulls
                 mull.Height = 0                                                                                                     'Set the height of the mull to 0.
             Next
@@ -551,7 +551,7 @@ Partial Public Class Library
             Dim ws As Window
             For Each ws In windowset.Windows
                 Select Case ws.WindowType
-                    Case WindowTypes.Oval
+                    Case WindowTypes.FullOval
                         ' With a = W/2 and b = H/2, r = (sqrt(b^2 + a^2) - (a - b)) / 2 /
                         ' cos(atan(b/a)). For example, W = 80 and H = 60 give r = (50 - 10) / 2 /
                         ' 0.8 = 25, and then the major radius is 25 + 15 / sin(2 * atan(5/15)) =
@@ -569,8 +569,8 @@ Partial Public Class Library
                         ws.Dimensions("Frame Minor Radius").Locked = True
                         ws.Dimensions("Frame Major Radius").Locked = True
 
-                        ws.Dimensions("Frame Minor Radius").CommonLocked = Mibevex.CAD.CommonInterface.CommonLock.Lock
-                        ws.Dimensions("Frame Major Radius").CommonLocked = Mibevex.CAD.CommonInterface.CommonLock.Lock
+                        ws.Dimensions("Frame Minor Radius").CommonLocked = CommonLock.Locked
+                        ws.Dimensions("Frame Major Radius").CommonLocked = CommonLock.Locked
 
                         ' The set's radii are written and locked only when the set has those
                         ' dimensions; the window radii are set and locked either way.

@@ -1,21 +1,11 @@
 Imports System.Math
 Imports System.DBNull
-Imports ZALDETIA.BaseUI.UIConstants
-Imports ZALDETIA.Interface.Constants
-Imports ZALDETIA.Interface.LineItem
 Imports ZALDETIA.CommonLibrary
-Imports ZALDETIA.Data
 Imports System.ComponentModel
 Imports System
-Imports ZALDETIA.Interface
-Imports ZALDETIA.Interface.Window
-Imports ZALDETIA.Interface.Constants.Types
-Imports ZALDETIA.Interface.Window.AWindow
-Imports ZALDETIA.Interface.Window.Window
-Imports ZALDETIA.Interface.LineItem.LineItem
 
 Public Partial Class Library
-	Inherits ZALDETIA.Interface.VSALibrary
+	Inherits VSALibrary
 
 #Region "PKLIBRARY IDS"
 	'DO NOT CHANGE THESE NUMBERS!
@@ -277,10 +267,10 @@ Public Partial Class Library
 					OverallFrameWidth = NewDimension.Value
 					TotalWindowOpenings = OverallFrameWidth - MullWidth
 					'Determine the arc length from the overall frame width
-					ArcLength = GeneralMath.Round(CSng((TotalWindowOpenings - Sin(DegreesToRadians(AngleOfDeflection * (windowset.NumberWide - 1) / 2)) * 2) / 2 / Sin(DegreesToRadians((AngleOfDeflection * (windowset.NumberWide) / 2)))), 0.001, GeneralMath.RoundDirection.roundUp)
+					ArcLength = GeneralMath.Round(CSng((TotalWindowOpenings - Sin(DegreesToRadians(AngleOfDeflection * (windowset.NumberWide - 1) / 2)) * 2) / 2 / Sin(DegreesToRadians((AngleOfDeflection * (windowset.NumberWide) / 2)))), 0.001, GeneralMath.RoundDirection.Up)
 					' Arc length and unit width both round up to the next 0.001, so 12.3401
 					' becomes 12.341.
-					UnitWidth = GeneralMath.Round(CSng(Sin(DegreesToRadians(AngleOfDeflection)) * ArcLength / Cos(DegreesToRadians(AngleOfDeflection / 2))), 0.001, GeneralMath.RoundDirection.roundUp)
+					UnitWidth = GeneralMath.Round(CSng(Sin(DegreesToRadians(AngleOfDeflection)) * ArcLength / Cos(DegreesToRadians(AngleOfDeflection / 2))), 0.001, GeneralMath.RoundDirection.Up)
 
 					'Determine the total width of all of the windows
 					CalculatedWidths = 0
@@ -475,12 +465,12 @@ Public Partial Class Library
 					VentingFrameProportion = window.Dimensions("Venting Frame Proportion")
 					If Not IsNothing(VentingFrameProportion) Then
 						VentingFrameProportion.Visible = False
-						VentingFrameProportion.CommonLogicValue = CommonLogicValues.hidden
+						VentingFrameProportion.CommonLogicValue = CommonLogicValues.NeverDisplay
 					End If
 					VentingFrameHeight = window.Dimensions("Venting Frame Height")
 					If Not IsNothing(VentingFrameHeight) Then
 						VentingFrameHeight.Visible = False
-						VentingFrameHeight.CommonLogicValue = CommonLogicValues.hidden
+						VentingFrameHeight.CommonLogicValue = CommonLogicValues.NeverDisplay
 					End If
 			End Select
 			VentingFrameProportion = window.Dimensions("Venting Frame Proportion")

@@ -2,10 +2,6 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Runtime.InteropServices
-Imports ZALDETIA.Interface
-Imports ZALDETIA.DataAccessInterface
-Imports ZALDETIA.BusinessLogicInterface
-Imports ZALDETIA.Components
 Partial Public Class Library
     Inherits VSALibrary
 #Region " Dimension Utilities "
