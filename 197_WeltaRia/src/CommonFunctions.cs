@@ -44,19 +44,19 @@ namespace WeltaRia
 
 		/// <summary>
 		/// Strictness order is Alert, SoftStop, Required, Stop, None, so the numeric value does not
-		/// give the rank. The returned numbers 2, 3, 4 and 1 must match those enum members' values.
+		/// give the rank. The stricter member's own value is returned.
 		/// </summary>
 		public static int GetStricterStopType(int st1, int st2)
 		{
 			int StrictestStopType = 0;
 			if(st1== (int)StopTypeEnum.Alert || st2== (int)StopTypeEnum.Alert)
-				StrictestStopType = 2;
+				StrictestStopType = (int)StopTypeEnum.Alert;
 			else if(st1== (int)StopTypeEnum.SoftStop || st2== (int)StopTypeEnum.SoftStop)
-				StrictestStopType = 3;
+				StrictestStopType = (int)StopTypeEnum.SoftStop;
 			else if(st1== (int)StopTypeEnum.Required || st2== (int)StopTypeEnum.Required)
-				StrictestStopType = 4;
+				StrictestStopType = (int)StopTypeEnum.Required;
 			else if(st1== (int)StopTypeEnum.Stop || st2== (int)StopTypeEnum.Stop)
-				StrictestStopType = 1;
+				StrictestStopType = (int)StopTypeEnum.Stop;
 			else
 				StrictestStopType = 0;
 

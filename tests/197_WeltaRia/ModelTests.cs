@@ -7,6 +7,14 @@ namespace Suite.Tests
 {
     public class ModelTests
     {
+        [Fact]
+        public void StricterStopTypeIsTheStricterMemberItself()
+        {
+            var soft = ZALDETIA.CommonLibrary.StopTypeEnum.SoftStop;
+            Assert.Equal(ZALDETIA.CommonLibrary.StopTypeEnum.Alert, CommonFunctions.GetStricterStopType(soft, ZALDETIA.CommonLibrary.StopTypeEnum.Alert));
+            Assert.Equal(soft, CommonFunctions.GetStricterStopType(soft, ZALDETIA.CommonLibrary.StopTypeEnum.None));
+        }
+
         static Question Sizes()
         {
             Question q = new Question("Width", QuestionTypes.MultiChoiceNumeric);
