@@ -24,7 +24,27 @@ namespace ZALDETIA.AutoloaderMgr
         /// <summary>
         /// Check for updates is turned off or no internet connection is detected.
         /// </summary>
-        SkipUpdates
+        SkipUpdates,
+
+        /// <summary>
+        /// The check ran and nothing is left to update: the login goes on.
+        /// </summary>
+        SkipAll,
+
+        /// <summary>
+        /// The database update was skipped (a custom database): the login goes on and syncs.
+        /// </summary>
+        SkipDb,
+
+        /// <summary>
+        /// An update is required before the program may be used.
+        /// </summary>
+        ForceBreak,
+
+        /// <summary>
+        /// The Autoloader failed: the user logs in locally and the update is skipped.
+        /// </summary>
+        ErrorCompleting
     }
 
 }

@@ -54,6 +54,14 @@ namespace ZALDETIA.CommonLibrary.UI
 
 
         #region Public Methods
+        /// <summary>
+        /// True when the folder exists; local, mapped and UNC paths alike.
+        /// </summary>
+        public static bool FullDirectoryPathExists(string path)
+        {
+            return !string.IsNullOrEmpty(path) && System.IO.Directory.Exists(path);
+        }
+
         public static void SetCacheDirectoryUNC(ZALDETIA.CommonLibrary.DataCacheOptions cacheOptions, string cacheDirectory)
         {
                         // Cleared first so a local or unmapped directory leaves no stale network

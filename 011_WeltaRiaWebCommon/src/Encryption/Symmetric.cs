@@ -60,6 +60,21 @@ namespace WeltaRia.WebCommon.Encryption
             return Decrypt(data);
         }
 
+        /// <summary>The whole stream encrypted with the key, as a new stream at position 0.</summary>
+        public Stream Encrypt(Stream data, Data key, bool closeInput) { return Transform(data, key, closeInput, true); }
+
+        public Stream Decrypt(Stream data, Data key, bool closeInput) { return Transform(data, key, closeInput, false); }
+
+        private Stream Transform(Stream data, Data key, bool closeInput, bool encrypt)
+        {
+            var input = new MemoryStream();
+            data.CopyTo(input);
+            if (closeInput)
+                data.Close();
+            Data result = encrypt ? Encrypt(new Data(input.ToArray()), key) : Decrypt(new Data(input.ToArray()), key);
+            return new MemoryStream(result.Bytes);
+        }
+
         private static Data Transform(Data data, ICryptoTransform transform)
         {
             using (transform)

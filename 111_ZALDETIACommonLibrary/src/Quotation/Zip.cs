@@ -1,6 +1,8 @@
 // Compresses the stored XML and data blobs (missing from the first commit): each is one entry of a zip archive
 // (DotNetZip). Text goes in as UTF-8 with its byte order mark; text without the mark is read in the default encoding.
 using System.IO;
+using CompressionMode = System.IO.Compression.CompressionMode;
+using GZipStream = System.IO.Compression.GZipStream;
 using System.Linq;
 using System.Text;
 using Ionic.Zip;
@@ -54,6 +56,36 @@ namespace ZALDETIA.CommonLibrary
         public static byte[] GetDowngradedDefaultEncodingBinaryData(byte[] data)
         {
             return ZipData(Encoding.Default.GetBytes(UnZipData(data)));
+        }
+
+        /// <summary>
+        /// GZip of the whole stream (from its start when rewind is set) into a new stream at position 0.
+        /// </summary>
+        public static Stream CompressStream(Stream input, bool rewind, bool closeInput)
+        {
+            return GZip(input, rewind, closeInput, CompressionMode.Compress);
+        }
+
+        public static Stream DeCompressStream(Stream input, bool rewind, bool closeInput)
+        {
+            return GZip(input, rewind, closeInput, CompressionMode.Decompress);
+        }
+
+        private static Stream GZip(Stream input, bool rewind, bool closeInput, CompressionMode mode)
+        {
+            if (rewind && input.CanSeek)
+                input.Position = 0;
+            MemoryStream output = new MemoryStream();
+            if (mode == CompressionMode.Compress)
+                using (GZipStream gzip = new GZipStream(output, mode, true))
+                    input.CopyTo(gzip);
+            else
+                using (GZipStream gzip = new GZipStream(input, mode, true))
+                    gzip.CopyTo(output);
+            if (closeInput)
+                input.Close();
+            output.Position = 0;
+            return output;
         }
 
         private static byte[] UnZipDataByte(byte[] data, string password)
