@@ -51,7 +51,10 @@ namespace ZALDETIA.IDataAccess
     public enum LocalConversion
     {
         AddContactIDToQuotesTable = 0,
-        UserPricingPreferences = 1
+        UserPricingPreferences = 1,
+        // the names the local data access uses for the same conversions
+        ContactID_QuotesTable = AddContactIDToQuotesTable,
+        UserPricingPreferenceConversion = UserPricingPreferences
     }
 
     #region Locking Enums
@@ -84,7 +87,12 @@ namespace ZALDETIA.IDataAccess
         /// <summary>
         /// Item is locked for order processing.
         /// </summary>
-        LockedForOrderProcessing
+        LockedForOrderProcessing,
+        // other names of the same reasons, as the data access and the client name them
+        LockedByUser = LockedByCurrentUser,
+        LockedByOtherUser = LockedByAnotherUser,
+        LockByOrderProcess = LockedForOrderProcessing,
+        QuoteNotFound = NotFound
     } // End of enum LockReason
 
     /// <summary>

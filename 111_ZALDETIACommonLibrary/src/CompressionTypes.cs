@@ -3,6 +3,9 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum CompressionTypes
     {
-        Compress = 0
+        Compress = 0,
+        None = 1,
+        Zip = 2,
+        GZip = Compress
     }
 }

@@ -3,5 +3,7 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum CurrencyCodeTypes
     {
+        US,
+        CDN
     }
 }

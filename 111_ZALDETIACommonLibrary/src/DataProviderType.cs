@@ -23,6 +23,17 @@ namespace ZALDETIA.CommonLibrary
         SQL = SqlServer,
         Sql = SqlServer,
         SQLServer = SqlServer,
-        SqlServer2005 = SqlServer
+        SqlServer2005 = SqlServer,
+        MSAccess = OleDb,
+        MSSQL = SqlServer,
+        MSSQLServer = SqlServer,
+        MSSQLServer2018 = SqlServer,
+        LocalSQLServer = SqlServer,
+        MSSQLServerCE = SQLCE,
+        ProviderType_SQLCE = SQLCE,
+        SQLCE40 = SQLCE,
+        Sdf = SQLCE,
+        SqlCe35 = SQLCE,
+        ProviderType_SQLite = SQLite
     }
 }

@@ -11,6 +11,8 @@ namespace ZALDETIA.CommonLibrary
     {
         Native,
         XML,
-        NoPreference
+        NoPreference,
+        NativeFormat = Native,
+        UseCash = Native
     }
 }

@@ -16,6 +16,9 @@ namespace ZALDETIA.CommonLibrary
         public DateTime StartDate { get; set; }
         public DateTime EndDate { get; set; }
         public DateTime LastUpdated { get; set; }
+        /// <summary>The preset the period's percent comes from (Guid.Empty, or the attached PresetDiscount's, when none is named).</summary>
+        public Guid PresetDiscountID { get; set; }
+        public PresetDiscount PresetDiscount { get; set; }
 
         internal void GetSerialization(XmlWriter writer, string elementName)
         {

@@ -3,6 +3,8 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum EncryptionStatuses
     {
-        Enabled = 0
+        Enabled = 0,
+        NoEncryption = 1,
+        OptionalEncryption = Enabled
     }
 }

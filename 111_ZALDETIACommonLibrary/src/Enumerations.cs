@@ -117,6 +117,7 @@ namespace ZALDETIA.CommonLibrary
         SqlToAccess = 16,
         Sql_To_Access_Databases = SqlToAccess,
         // Use power of 2 values for each database name 
+        SqlServerAndSharedPKFile = 32
     }
 
     /// <summary>
@@ -152,14 +153,17 @@ namespace ZALDETIA.CommonLibrary
     {
         Keep,
         Discard,
-        PromptWithSecurity
+        PromptWithSecurity,
+        All
     }
 
     public enum SpecialOrderBeforePricingSetDisplayTBD
     {
         None,
         DealerManufacturer,
-        CustomerDealerManufacturer
+        CustomerDealerManufacturer,
+        DisplayAsTBD,
+        FillWithPriceZero
     }
 
     /// <summary>
@@ -171,7 +175,8 @@ namespace ZALDETIA.CommonLibrary
         Active = 0,
         Inactive,
         Deleted,
-        Hold
+        Hold,
+        Prospect
     }
 
     /// <summary>
@@ -189,7 +194,9 @@ namespace ZALDETIA.CommonLibrary
         Alert = 6,
         Required = 7,
         Default = 8,
-        ZeroQuestion = 9
+        ZeroQuestion = 9,
+        WarnOnce = 10,
+        NoStop = None
     }
 
     public enum TransactionStatuses
@@ -255,7 +262,10 @@ namespace ZALDETIA.CommonLibrary
         DCP = 0,
         MCP = 1,
         DMS = 2,
-        Production = 3
+        Production = 3,
+        NotApplicable = 4,
+        Distributor = DCP,
+        Manufacturer = MCP
     }
 
     public enum UserInfoTabEnum
@@ -276,7 +286,8 @@ namespace ZALDETIA.CommonLibrary
     public enum VersionType
     {
         Catalog,
-        CentralizedProductFilterVersion
+        CentralizedProductFilterVersion,
+        PK
     }
 
     /// <summary>
@@ -338,7 +349,8 @@ namespace ZALDETIA.CommonLibrary
     {
         Always = 0,
         Manufacturer,
-        ClientHasInstaller
+        ClientHasInstaller,
+        QuoteLeadTimeAndCustomLineInstallable
     }
 
     public enum WorkflowLinkTypes
@@ -358,6 +370,7 @@ namespace ZALDETIA.CommonLibrary
         None = 0,
         Active = 1,
         Inactive = 2,
+        Unknown = None
     }
 
     public static class TrainingCodes
@@ -434,7 +447,13 @@ namespace ZALDETIA.CommonLibrary
         TouchTimes = 0,
         TouchTimeServices,
         TouchTimeComponents,
-        TouchTimeProblems
+        TouchTimeProblems,
+        Survey,
+        Install,
+        Removal,
+        Client,
+        Site,
+        UnitType
     }
 
     /// <summary>

@@ -1,5 +1,7 @@
 // Favorite: missing from the first commit; written from its callers (ImageHelpers draws its line item; 121 saves
-// and loads the user's favorites). A line item a user keeps, with the size its picture is drawn at.
+// and loads the user's favorites; 106 keeps them in the local Favorites table). A line item a user keeps, with the
+// size its picture is drawn at.
+using System;
 using ZALDETIA.CommonLibrary.Quotation;
 
 namespace ZALDETIA.CommonLibrary
@@ -9,5 +11,18 @@ namespace ZALDETIA.CommonLibrary
         public clsLineItemMaster LineItemMaster { get; set; }
         public int ImageWidth { get; set; }
         public int ImageHeight { get; set; }
+        public int FavoriteID { get; set; }
+        public Guid UserID { get; set; }
+        public Guid ClientID { get; set; }
+        public string ClientName { get; set; }
+        public int BrandID { get; set; }
+        public string Name { get; set; }
+        public string Description { get; set; }
+        public DateTime LastUpdatedDate { get; set; }
+        public string UnitConfigHashCode { get; set; }
+        public int UnitConfigHashCheckDigit { get; set; }
+        public string UnitDrawingHashCode { get; set; }
+        public int UnitDrawingHashCheckDigit { get; set; }
+        public FavoriteActions UserAction { get; set; }
     }
 }

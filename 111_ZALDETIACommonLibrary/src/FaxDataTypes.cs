@@ -3,5 +3,8 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum FaxDataTypes
     {
+        PDF,
+        HTML,
+        Pdf = PDF
     }
 }

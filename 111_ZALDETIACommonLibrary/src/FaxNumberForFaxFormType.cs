@@ -3,6 +3,8 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum FaxNumberForFaxFormType
     {
-        Client = 0
+        Client = 0,
+        ClientShippingAddress = 1,
+        ClientShipAddress = ClientShippingAddress
     }
 }

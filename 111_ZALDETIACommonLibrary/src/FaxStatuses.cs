@@ -3,5 +3,8 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum FaxStatuses
     {
+        ALL = -1,
+        Pending = 0,
+        PendingFax = Pending
     }
 }

@@ -3,6 +3,7 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum HeldItemDeliveryMethods
     {
-        None = 0
+        None = 0,
+        HandDeliver = 1
     }
 }

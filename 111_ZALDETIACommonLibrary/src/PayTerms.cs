@@ -15,6 +15,14 @@ namespace ZALDETIA.CommonLibrary
         public string PayTermsCode { get; set; }
         public string Terms { get; set; }
         public string Abbrev { get; set; }
+        public float DiscountPct { get; set; }
+        public int DiscountDay { get; set; }
+        public int InvoiceDay { get; set; }
+        public string Notes { get; set; }
+        public bool AlwaysVisible { get; set; }
+        /// <summary>Whether the term came with a client association (a ClientID) and so its client's own text.</summary>
+        public bool IsClientAssociated { get; set; }
+        public string PayTermsCustom { get; set; }
 
         public string GetSerialization()
         {

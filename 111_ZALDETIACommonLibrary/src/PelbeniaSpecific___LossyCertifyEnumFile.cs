@@ -34,7 +34,8 @@ namespace ZALDETIA.CommonLibrary
 		/// checked against the defined members.
 		/// </summary>
 		Windows = 0,
-		Doors = 5
+		Doors = 5,
+		Plain = 6
 	}
 
 	public enum InstallationMaterialTypes
@@ -546,7 +547,8 @@ namespace ZALDETIA.CommonLibrary
 		DownloadPK,
 		Cancel,
 		UpdatePK,
-		Normal
+		Normal,
+		WhenExternalUser
 	}
 
 	public enum MultilevelBomLevelTypes
@@ -672,13 +674,210 @@ namespace ZALDETIA.CommonLibrary
 		ExtraCode9,
 		ExtraCode10,
 		ExtraCode11,
-		ExtraCode12
+		ExtraCode12,
+		ClientSpecificLabelsID,
+		CustomerNFRCLabelsID,
+		Film,
+		FilmSpacer,
+		FrameSightLineEndExt,
+		FrameSightLineHeaderExt,
+		FrameSightLineJambExt,
+		FrameSightLineMidExt,
+		FrameSightLineRailExt,
+		FrameSightLineSillExt,
+		FrameSightLineStileExt,
+		GapFill,
+		GapFillLeftExt,
+		GapFillMidHorzExt,
+		GapFillMidVertExt,
+		GapFillPct,
+		GapFillPctLeftExt,
+		GapFillPctMidHorzExt,
+		GapFillPctMidVertExt,
+		GapFillPctRightExt,
+		GapFillPctSillExt,
+		GapFillPctTopExt,
+		GapFillRightExt,
+		GapFillSillExt,
+		GapFillTopExt,
+		ID,
+		NFRCDefaultLabelsID,
+		NoNFRCField,
+		RowID,
+		Spacer,
+		CPDIACodeID = CPDIACode,
+		CPDManufacturerIdentifierID = CPDManufacturerIdentifier,
+		DoorCoreFillID = DoorCoreFill,
+		DoorDescriptionID = DoorDescription,
+		DoorPanelMaterialID = DoorPanelMaterial,
+		DoorSkinMaterialID = DoorSkinMaterial,
+		DoorSubstructureID = DoorSubstructure,
+		EmissivitySurface10Dec = EmissivitySurface10,
+		EmissivitySurface11Dec = EmissivitySurface11,
+		EmissivitySurface12Dec = EmissivitySurface12,
+		EmissivitySurface13Dec = EmissivitySurface13,
+		EmissivitySurface14Dec = EmissivitySurface14,
+		EmissivitySurface15Dec = EmissivitySurface15,
+		EmissivitySurface16Dec = EmissivitySurface16,
+		EmissivitySurface1Dec = EmissivitySurface1,
+		EmissivitySurface2Dec = EmissivitySurface2,
+		EmissivitySurface3Dec = EmissivitySurface3,
+		EmissivitySurface4Dec = EmissivitySurface4,
+		EmissivitySurface5Dec = EmissivitySurface5,
+		EmissivitySurface6Dec = EmissivitySurface6,
+		EmissivitySurface7Dec = EmissivitySurface7,
+		EmissivitySurface8Dec = EmissivitySurface8,
+		EmissivitySurface9Dec = EmissivitySurface9,
+		ExtraCode10ID = ExtraCode10,
+		ExtraCode11ID = ExtraCode11,
+		ExtraCode12ID = ExtraCode12,
+		ExtraCode1ID = ExtraCode1,
+		ExtraCode2ID = ExtraCode2,
+		ExtraCode3ID = ExtraCode3,
+		ExtraCode4ID = ExtraCode4,
+		ExtraCode5ID = ExtraCode5,
+		ExtraCode6ID = ExtraCode6,
+		ExtraCode7ID = ExtraCode7,
+		ExtraCode8ID = ExtraCode8,
+		ExtraCode9ID = ExtraCode9,
+		FrameAbsorptanceDec = FrameAbsorptance,
+		FrameCodeID = FrameCode,
+		FrameEmissivityDec = FrameEmissivity,
+		GapFill1ID = GapFill1,
+		GapFill2ID = GapFill2,
+		GapFill3ID = GapFill3,
+		GapFill4ID = GapFill4,
+		GapFill5ID = GapFill5,
+		GapFill6ID = GapFill6,
+		GapFill7ID = GapFill7,
+		GapFillPct1ID = GapFillPct1,
+		GapFillPct2ID = GapFillPct2,
+		GapFillPct3ID = GapFillPct3,
+		GapFillPct4ID = GapFillPct4,
+		GapFillPct5ID = GapFillPct5,
+		GapFillPct6ID = GapFillPct6,
+		GapFillPct7ID = GapFillPct7,
+		GapWidth1Dec = GapWidth1,
+		GapWidth2Dec = GapWidth2,
+		GapWidth3Dec = GapWidth3,
+		GapWidth4Dec = GapWidth4,
+		GapWidth5Dec = GapWidth5,
+		GapWidth6Dec = GapWidth6,
+		GapWidth7Dec = GapWidth7,
+		GridCodeID = GridCode,
+		GridSizeDec = GridSize,
+		PaneThickness1Dec = PaneThickness1,
+		PaneThickness2Dec = PaneThickness2,
+		PaneThickness3Dec = PaneThickness3,
+		PaneThickness4Dec = PaneThickness4,
+		PaneThickness5Dec = PaneThickness5,
+		PaneThickness6Dec = PaneThickness6,
+		PaneThickness7Dec = PaneThickness7,
+		PaneThickness8Dec = PaneThickness8,
+		SashCodeID = SashCode,
+		SpacerCodeID = SpacerCode,
+		TintCodeID = TintCode,
+		dEmissivitySurface1 = EmissivitySurface1,
+		dEmissivitySurface10 = EmissivitySurface10,
+		dEmissivitySurface11 = EmissivitySurface11,
+		dEmissivitySurface12 = EmissivitySurface12,
+		dEmissivitySurface13 = EmissivitySurface13,
+		dEmissivitySurface14 = EmissivitySurface14,
+		dEmissivitySurface15 = EmissivitySurface15,
+		dEmissivitySurface16 = EmissivitySurface16,
+		dEmissivitySurface2 = EmissivitySurface2,
+		dEmissivitySurface3 = EmissivitySurface3,
+		dEmissivitySurface4 = EmissivitySurface4,
+		dEmissivitySurface5 = EmissivitySurface5,
+		dEmissivitySurface6 = EmissivitySurface6,
+		dEmissivitySurface7 = EmissivitySurface7,
+		dEmissivitySurface8 = EmissivitySurface8,
+		dEmissivitySurface9 = EmissivitySurface9,
+		dFrameAbsorptance = FrameAbsorptance,
+		dFrameEmissivity = FrameEmissivity,
+		dGapWidth1 = GapWidth1,
+		dGapWidth2 = GapWidth2,
+		dGapWidth3 = GapWidth3,
+		dGapWidth4 = GapWidth4,
+		dGapWidth5 = GapWidth5,
+		dGapWidth6 = GapWidth6,
+		dGapWidth7 = GapWidth7,
+		dGridSize = GridSize,
+		dPaneThickness1 = PaneThickness1,
+		dPaneThickness2 = PaneThickness2,
+		dPaneThickness3 = PaneThickness3,
+		dPaneThickness4 = PaneThickness4,
+		dPaneThickness5 = PaneThickness5,
+		dPaneThickness6 = PaneThickness6,
+		dPaneThickness7 = PaneThickness7,
+		dPaneThickness8 = PaneThickness8,
+		iGRPID = GRPID,
+		iPane1 = Pane1,
+		iPane2 = Pane2,
+		iPane3 = Pane3,
+		iPane4 = Pane4,
+		iPane5 = Pane5,
+		iPane6 = Pane6,
+		iPane7 = Pane7,
+		iPane8 = Pane8,
+		ibCPDIACode = CPDIACode,
+		ibCPDManufacturerIdentifier = CPDManufacturerIdentifier,
+		ibDoorCoreFill = DoorCoreFill,
+		ibDoorDescription = DoorDescription,
+		ibDoorPanelMaterial = DoorPanelMaterial,
+		ibDoorSkinMaterial = DoorSkinMaterial,
+		ibDoorSubstructure = DoorSubstructure,
+		ibExtraCode1 = ExtraCode1,
+		ibExtraCode10 = ExtraCode10,
+		ibExtraCode11 = ExtraCode11,
+		ibExtraCode12 = ExtraCode12,
+		ibExtraCode2 = ExtraCode2,
+		ibExtraCode3 = ExtraCode3,
+		ibExtraCode4 = ExtraCode4,
+		ibExtraCode5 = ExtraCode5,
+		ibExtraCode6 = ExtraCode6,
+		ibExtraCode7 = ExtraCode7,
+		ibExtraCode8 = ExtraCode8,
+		ibExtraCode9 = ExtraCode9,
+		ibFrameCode = FrameCode,
+		ibGapFill1 = GapFill1,
+		ibGapFill2 = GapFill2,
+		ibGapFill3 = GapFill3,
+		ibGapFill4 = GapFill4,
+		ibGapFill5 = GapFill5,
+		ibGapFill6 = GapFill6,
+		ibGapFill7 = GapFill7,
+		ibGapFillPct1 = GapFillPct1,
+		ibGapFillPct2 = GapFillPct2,
+		ibGapFillPct3 = GapFillPct3,
+		ibGapFillPct4 = GapFillPct4,
+		ibGapFillPct5 = GapFillPct5,
+		ibGapFillPct6 = GapFillPct6,
+		ibGapFillPct7 = GapFillPct7,
+		ibGridCode = GridCode,
+		ibSashCode = SashCode,
+		ibSpacerCode = SpacerCode,
+		ibTintCode = TintCode,
+		sCPDNumber = CPDNumber,
+		sCPDProductLine = CPDProductLine,
+		sManufacturerProductCode = ManufacturerProductCode,
+		sbCPDProductIndex = CPDProductIndex,
+		sbCPDProductLineNumber = CPDProductLineNumber,
+		sbCPDProductNumber = CPDProductNumber,
+		[IsValueType] OutputUfactorDec = UFactor,
+		[IsValueType] OutputSHGCDec = SHGC,
+		[IsValueType] OutputVTDec = VT,
+		[IsValueType] OutputCR = CR,
+		[SqlDistinctInvalid] OutputExtraFields = ExtraFields,
+		CPDManufacturerID = CPDManufacturerIdentifier
 	}
 
 	public enum NewQuoteRecordSortingEnum
 	{
 		NotSpecified = 0,
-		DefaultClient = 1
+		DefaultClient = 1,
+		GoToTopOfPage = 2,
+		NameDescending = 3
 	}
 
 	/// <summary>
@@ -1239,7 +1438,8 @@ namespace ZALDETIA.CommonLibrary
 	public enum QueueBackgroundProcess
 	{
 		None,
-		Order
+		Order,
+		NotQueuedForAnything = None
 	}
 
 	public enum QueueSaveType
@@ -1272,7 +1472,8 @@ namespace ZALDETIA.CommonLibrary
 		All = -1,
 		None = 0,
 		Save = 1,
-		Order = 2
+		Order = 2,
+		AutoQuoteThread = 4
 	}
 
 	public enum QuickFindSearchType
@@ -1341,7 +1542,8 @@ namespace ZALDETIA.CommonLibrary
 		RelatedItems,
 		History,
 		Discounts,
-		Billing
+		Billing,
+		OnSoldToBillingTab
 	}
 
 	public enum QuoteDiscountItemLevelTotalTypes
@@ -1512,7 +1714,8 @@ namespace ZALDETIA.CommonLibrary
 		/// <summary>
 		/// Special log type.
 		/// </summary>
-		DirectSQLTimeInMS
+		DirectSQLTimeInMS,
+		MethodEllapsedTime
 	}
 
 	public enum RenderingTiers
@@ -1592,13 +1795,15 @@ namespace ZALDETIA.CommonLibrary
 		None = 0,
 		Order = 1,
 		Certify = 2,
-		Save = 4
+		Save = 4,
+		CleanQuote = 8
 	}
 
 	public enum ReportQuoteNum
 	{
 		SingleQuote,
-		MultiQuote
+		MultiQuote,
+		UD
 	}
 
 	public enum RequiredDataFieldName

@@ -1,6 +1,8 @@
 // SQLHelper: missing from the first commit; written from its callers (date pickers and quote dates take its smalldatetime
 // bounds; client search, product groups and inventory costing build SQL text with it).
 using System;
+using System.Collections.Generic;
+using System.Linq;
 
 namespace ZALDETIA.CommonLibrary
 {
@@ -35,6 +37,40 @@ namespace ZALDETIA.CommonLibrary
         {
             return "CAST(CASE WHEN COL_LENGTH('" + MakeSQLStatementSafeQuotesAllowed(schema + "." + table) + "', '"
                 + MakeSQLStatementSafeQuotesAllowed(column) + "') IS NULL THEN 0 ELSE 1 END AS bit)";
+        }
+
+        /// <summary>Whether a search text holds wildcards (* ? of the user, % _ of SQL), so it is matched with LIKE.</summary>
+        public static bool NeedsLikeClause(string value)
+        {
+            return value != null && value.IndexOfAny(new[] { '*', '?', '%', '_' }) >= 0;
+        }
+
+        /// <summary>The user's wildcards in SQL's: * becomes %, ? becomes _.</summary>
+        public static string MakeSQLStatementForWildCardSearch(string value)
+        {
+            return value == null ? string.Empty : value.Replace('*', '%').Replace('?', '_');
+        }
+
+        /// <summary>Search text for a quoted SQL literal: quotes doubled, the user's wildcards and SQL's own both kept.</summary>
+        public static string MakeSQLStatementForWCSearchWithSQLWCSupport(string value)
+        {
+            return MakeSQLStatementForWildCardSearch(MakeSQLStatementSafeQuotesAllowed(value));
+        }
+
+        /// <summary>"IN (1,2)" for numbers, "IN ('a','b')" for Guids and text (quotes doubled); no values give "IN (NULL)".</summary>
+        public static string BuildInStatement<T>(IEnumerable<T> values)
+        {
+            bool quoted = !(typeof(T).IsPrimitive || typeof(T) == typeof(decimal));
+            List<string> items = values.Select(v => quoted ? "'" + MakeSQLStatementSafeQuotesAllowed(Convert.ToString(v)) + "'" : Convert.ToString(v, System.Globalization.CultureInfo.InvariantCulture)).ToList();
+            return "IN (" + (items.Count == 0 ? "NULL" : string.Join(",", items)) + ")";
+        }
+
+        /// <summary>A SQL Server full-text condition on the column that every word of the text starts a word of it.</summary>
+        public static string MakeSQLStatementForFullTextWildCardSearch(string text, string column)
+        {
+            IEnumerable<string> words = (text ?? string.Empty).Replace("\"", "").Split(new[] { ' ' }, StringSplitOptions.RemoveEmptyEntries)
+                .Select(w => "\"" + MakeSQLStatementSafeQuotesAllowed(w) + "*\"");
+            return "CONTAINS(" + column + ", '" + string.Join(" AND ", words) + "')";
         }
     }
 }

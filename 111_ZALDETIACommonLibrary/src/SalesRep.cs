@@ -15,7 +15,11 @@ namespace ZALDETIA.CommonLibrary
         public string SalesRepCode { get; set; }
         public string RepName { get; set; }
         public Guid UserID { get; set; }
-        public bool Active { get; set; }
+        /// <summary>The rep's active code as the SalesRep table holds it (compared with the configured active code).</summary>
+        public string Active { get; set; }
+        public string Notes { get; set; }
+        public string ExtraData { get; set; }
+        public string AssociatedClientExtraField1 { get; set; }
 
         public string GetSerialization()
         {
@@ -26,7 +30,7 @@ namespace ZALDETIA.CommonLibrary
             writer.WriteElementString("SalesRepCode", SalesRepCode ?? string.Empty);
             writer.WriteElementString("RepName", RepName ?? string.Empty);
             writer.WriteElementString("UserID", UserID.ToString());
-            writer.WriteElementString("Active", Active.ToString());
+            writer.WriteElementString("Active", Active ?? string.Empty);
             writer.WriteEndElement();
             writer.Flush();
             writer.Close();
@@ -45,7 +49,7 @@ namespace ZALDETIA.CommonLibrary
             child = node.SelectSingleNode("UserID");
             if (child != null) UserID = new Guid(child.InnerText);
             child = node.SelectSingleNode("Active");
-            if (child != null) Active = bool.Parse(child.InnerText);
+            if (child != null) Active = child.InnerText;
         }
 
         protected override byte[] GetBinarySerialization(SerializationWriter writer, bool CalledFromParent)
@@ -55,7 +59,7 @@ namespace ZALDETIA.CommonLibrary
             writer.WriteOptimized(SalesRepCode);
             writer.WriteOptimized(RepName);
             writer.Write(UserID);
-            writer.Write(Active);
+            writer.WriteOptimized(Active);
             return SerializationWriter.ReturnData(writer, CalledFromParent);
         }
 
@@ -67,7 +71,7 @@ namespace ZALDETIA.CommonLibrary
             SalesRepCode = reader.ReadOptimizedString();
             RepName = reader.ReadOptimizedString();
             UserID = reader.ReadGuid();
-            Active = reader.ReadBoolean();
+            Active = reader.ReadOptimizedString();
             if (!CalledFromParent) reader.Close();
         }
     }

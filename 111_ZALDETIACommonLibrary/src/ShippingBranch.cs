@@ -1,6 +1,8 @@
 // ShippingBranch: missing from the first commit; written from its callers (QuoteSaveContainer (ClientInformationPassedToConfigurator for DiscountInfo) writes and reads it inside its
 // own XML and binary forms): a branch that orders ship from (121 reads them from the ShippingBranch table).
 using System;
+using System.Collections.Generic;
+using System.Data;
 using System.Globalization;
 using System.Xml;
 using WeltaRia.WebCommon;
@@ -11,8 +13,46 @@ namespace ZALDETIA.CommonLibrary
     {
         private const short m_iBinarySerializeVersion = 1;
 
+        public ShippingBranch() { }
+
+        /// <summary>
+        /// From a row of the ShippingBranch table (the local data access reads them so); NULL columns stay unset.
+        /// </summary>
+        public ShippingBranch(DataRow row)
+        {
+            ShippingBranchID = (Guid)row["ShippingBranchID"];
+            Name = row["Name"] as string;
+            Address1 = row["Address1"] as string;
+            Address2 = row["Address2"] as string;
+            City = row["City"] as string;
+            State = row["State"] as string;
+            Zip = row["Zip"] as string;
+            Email = row["Email"] as string;
+            Fax = row["Fax"] as string;
+            Phone = row["Phone"] as string;
+            if (row["CountryID"] != DBNull.Value)
+                CountryID = Convert.ToInt32(row["CountryID"]);
+            if (row["IsActive"] != DBNull.Value)
+                IsActive = Convert.ToBoolean(row["IsActive"]);
+            if (row["ParentBranchID"] != DBNull.Value)
+                ParentBranchID = (Guid)row["ParentBranchID"];
+        }
+
         public Guid ShippingBranchID { get; set; }
         public string Name { get; set; }
+        public string Address1 { get; set; }
+        public string Address2 { get; set; }
+        public string City { get; set; }
+        public string State { get; set; }
+        public string Zip { get; set; }
+        public int CountryID { get; set; }
+        public string Email { get; set; }
+        public string Fax { get; set; }
+        public string Phone { get; set; }
+        public bool IsActive { get; set; }
+        public Guid ParentBranchID { get; set; }
+        /// <summary>The names of the product groups that ship from the branch (ProductGroupsToShippingBranches).</summary>
+        public List<string> ProductGroups { get; set; } = new List<string>();
 
         public string GetSerialization()
         {

@@ -1,5 +1,6 @@
 // TranslationHelper: missing from the first commit; written from its callers (clsNameValueVisible.DisplayName, which
-// shows the raw name when this gives an empty string; the Translator, which loads the price-mod translations into it).
+// shows the raw name when this gives an empty string; the Translator, which loads the price-mod translations into it;
+// the local data access, which loads the discount translations).
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary
@@ -7,6 +8,7 @@ namespace ZALDETIA.CommonLibrary
     public static class TranslationHelper
     {
         private static readonly Dictionary<string, string> m_dPriceModsTranslations = new Dictionary<string, string>();
+        private static readonly Dictionary<string, string> m_dDiscountsTranslations = new Dictionary<string, string>();
 
         public static void AddPriceModsTranslation(int lcid, string originalName, string translatedName)
         {
@@ -20,11 +22,29 @@ namespace ZALDETIA.CommonLibrary
                 return m_dPriceModsTranslations.Count > 0;
         }
 
+        public static void AddDiscountsTranslation(int lcid, string discountName, string translatedName)
+        {
+            lock (m_dDiscountsTranslations)
+                m_dDiscountsTranslations[lcid + "|" + discountName] = translatedName;
+        }
+
+        public static bool HasDiscountsTranslations()
+        {
+            lock (m_dDiscountsTranslations)
+                return m_dDiscountsTranslations.Count > 0;
+        }
+
+        /// <summary>
+        /// The price mod's translation, else the discount's of that name; empty when there is none.
+        /// </summary>
         public static string TranslateName(int lcid, string name)
         {
             string translatedName;
             lock (m_dPriceModsTranslations)
-                return m_dPriceModsTranslations.TryGetValue(lcid + "|" + name, out translatedName) ? translatedName : string.Empty;
+                if (m_dPriceModsTranslations.TryGetValue(lcid + "|" + name, out translatedName))
+                    return translatedName;
+            lock (m_dDiscountsTranslations)
+                return m_dDiscountsTranslations.TryGetValue(lcid + "|" + name, out translatedName) ? translatedName : string.Empty;
         }
     }
 }

@@ -13,6 +13,10 @@ namespace ZALDETIA.AutoloaderLib
     /// </summary>
     public class PKBrandDependenciesList : List<PKBrandDependencies>
     {
+        public PKBrandDependenciesList() { }
+
+        public PKBrandDependenciesList(IEnumerable<PKBrandDependencies> items) : base(items) { }
+
         /// <summary>
         /// Returns the first match, or null when the version is absent.
         /// </summary>

@@ -7,5 +7,6 @@ namespace WeltaRia
     {
         Low,
         High,
+        Debug = High
     }
 }

@@ -19,7 +19,14 @@ namespace WeltaRia
         GlobalChanges,
         Standard,
         System, Mirroring, Unknown, Individual, Default, None, BACKEND,
-        Custom
+        Custom,
+        AppliedStandard = Standard,
+        DefaultConfiguratorPreference = Preferences,
+        OrderUpdate = GlobalChanges,
+        SpecSource = BACKEND,
+        LayoutEngine = Default,
+        LeftHand = Default,
+        Either = User
     }
 
     public enum AssemblyTypes
@@ -36,12 +43,22 @@ namespace WeltaRia
     {
         Original,
         Internationalized,
+        Classic = Original,
+        Pivot = Original,
+        Format2 = Original,
+        Modernized = Internationalized,
+        Normalized = Internationalized,
+        Unicode = Internationalized
     }
     
     public enum AttributesTableType
     {
         Attributes,
         AttributesPricing,
+        All,
+        ATTR_TABLE_TYPE_ATTRIBUTES = Attributes,
+        ATTR_TABLE_TYPE_PRICING_ATTRIBUTES = AttributesPricing,
+        Pricing = AttributesPricing
     }
 
     public enum AvailableStepQuestionTypes
@@ -58,6 +75,15 @@ namespace WeltaRia
         MullQuestion,
         GeneralQuestion,
         WindowSetProperty,
+        SpecialConfigurator,
+        SpecialConfigurator_EW,
+        SpecialConfigurator_LiteApp,
+        ExtensibleMull = ExtensibleMullQuestion,
+        GrilleApp = GrilleAppQuestion,
+        GrillePattern = GrillePatternQuestion,
+        Grille = GrilleQuestion,
+        Question = WindowQuestion,
+        Wrapping = WrappingQuestion
     }
 
     public enum CalculateStartYsVersions
@@ -90,7 +116,8 @@ namespace WeltaRia
         None,
         Auto,
         Manual,
-        CalculatedNonEditable
+        CalculatedNonEditable,
+        Relevant = AlwaysDisplay
     }
 
     public enum CompiledPKDLLTypes
@@ -105,6 +132,11 @@ namespace WeltaRia
         Side,
         Both,
         None,
+        Upper = Top,
+        Side1 = Top,
+        Lower = Side,
+        Side2 = Side,
+        All = Both
     }
     
     public enum DaylightOpeningOffsetType
@@ -153,12 +185,15 @@ namespace WeltaRia
         NotSet = 0,
         Glass,
         Slab,
+        GlassDefinitionSize = Glass,
+        MainGlass = Glass
     }
 
     public enum ExpandedState
     {
         Expanded,
         Collapsed,
+        Normal = Expanded
     }
 
     /// <summary>
@@ -177,7 +212,9 @@ namespace WeltaRia
         NotSupported,
         DoNotChange,
         Exterior,
-        Interior
+        Interior,
+        Unknown = NotSupported,
+        Paired = NotSupported
     }
 
     /// <summary>
@@ -191,6 +228,9 @@ namespace WeltaRia
         NotSpecified = 2,
         InsideHardware = 3,
         ShowBoth = 4,
+        Default = NotSpecified,
+        Exclusion = Unavailable,
+        NonFlankerSizeAvailable = Available
     }
 
     public enum GeneralShapeTypesApp
@@ -410,7 +450,8 @@ namespace WeltaRia
         Rows,
         Custom,
         Matrix,
-        Stitched
+        Stitched,
+        Horizontal = Columns
     }
 
     public enum LookStatusFlag
@@ -472,7 +513,9 @@ namespace WeltaRia
         Scalable,
         SpecialShapeCornerMullFractional,
         horzmisc,
-        sill
+        sill,
+        MT_CallHeight = CalloutHeight,
+        MT_CallWidth = CalloutWidth
     }
 
     public enum MirrorMullTypes
@@ -494,7 +537,11 @@ namespace WeltaRia
     {
         Vertical,
         Horizontal,
-        Undefined
+        Undefined,
+        Door,
+        Hmull = Horizontal,
+        Vmull = Vertical,
+        Interior = Horizontal
     }
 
     /// <summary>
@@ -508,7 +555,11 @@ namespace WeltaRia
         Locked = 3,
         Classic, NTypes,
         Answered,
-        Best
+        Best,
+        Dynamic = FreeNumeric,
+        Numeric = FreeNumeric,
+        Standard = MultiChoiceNumeric,
+        Options = MultiChoiceNumeric
     }
 
     /// <summary>
@@ -532,7 +583,11 @@ namespace WeltaRia
         Structural,
         Sash,
         Vertical,
-        Wrap
+        Wrap,
+        CurrentRow = AlignedWith,
+        Height = AlignedWith,
+        Dynamic = Custom,
+        Unknown = None
     }
 
     /// <summary>
@@ -545,6 +600,8 @@ namespace WeltaRia
         Bottom,
         Left,
         Right = 4,
+        Upper = Top,
+        Lower = Bottom
     }
 
     /// <summary>
@@ -603,6 +660,23 @@ namespace WeltaRia
         DetermineFromPKVersion,
         DBDriven,
         FromPK,
+        CLEAR_TEXT_XML = DBDriven,
+        DBContent = DBDriven,
+        DBRetrieved = DBDriven,
+        Database = DBDriven,
+        USE_DB = DBDriven,
+        tSQLHelperFunctions = DBDriven,
+        PKDataMethods_SQLCE = DBDriven,
+        Local = DBDriven,
+        GetSQLReady = DBDriven,
+        RAPTOR_DB = FromPK,
+        Injected = FromPK,
+        PKDataMethods_Injected = FromPK,
+        FullyPKGenerated = FromPK,
+        PKDLL = FromPK,
+        USE_XML = FromPK,
+        DLLBusinessLogic = FromPK,
+        PackageKiteObject = FromPK
     }
 
     public enum ParametricItemType
@@ -653,7 +727,10 @@ namespace WeltaRia
     public enum ProductConfigurations
     {
         Standard, Bay, Bow, Transom, SingleSidelite, DoubleSidelite, GardenWindow, Stack, SkyWall, CommonFrame, CornerUnit,
-        NotSpecified = -1
+        NotSpecified = -1,
+        None = NotSpecified,
+        none = NotSpecified,
+        AnyConfiguration = NotSpecified
     }
 
     /// <summary>
@@ -806,6 +883,8 @@ namespace WeltaRia
         Shower = 141,
         PushOutAwning = 142,
         TiltSingleSlider = 143,
+        None = NotSpecified,
+        AnyProductType = NotSpecified
     }
     
     /// <summary>
@@ -851,7 +930,15 @@ namespace WeltaRia
         FreeNumeric = 1,
         FreeText = 2,
         MultiChoiceText = 3,
-        Separator
+        Separator,
+        Numeric = FreeNumeric,
+        WholeNumeric = MultiChoiceNumeric,
+        MultipleChoice = MultiChoiceText,
+        OptionBox = FreeText,
+        PercentageQuestion = FreeNumeric,
+        ValueQuestion = MultiChoiceNumeric,
+        RepeaterQuestion = MultiChoiceText,
+        BooleanQuestion = FreeText
     }
 
     public enum QuickCodeTypes
@@ -860,6 +947,14 @@ namespace WeltaRia
         WindowsetXML,
         WindowSetNoXML,
         FullyConfigured,
+        WindowStandards = WindowsetXML,
+        WSQC = WindowsetXML,
+        MiscItems = WindowSetNoXML,
+        WSQC2 = WindowSetNoXML,
+        UnconfiguredQuickCode = Normal,
+        Standard = Normal,
+        FullyConfiguredQuickCode = FullyConfigured,
+        WindowSetStandard = FullyConfigured
     }
 
     public enum RatingComparisonType
@@ -936,6 +1031,11 @@ namespace WeltaRia
     {
         WindowBased,
         DimensionBased,
+        WindowSetStandard = WindowBased,
+        WindowSetStandards = WindowBased,
+        StandardSet = DimensionBased,
+        Stack = DimensionBased,
+        GroupStandards = DimensionBased
     }
 
     public enum StandardWindowLocations
@@ -999,6 +1099,8 @@ namespace WeltaRia
         BaseProductType = 5,
         SubUnitType = 6,
         SeriesFamily = 7,
+        Product = ProductType,
+        SubUnit = SubUnitType
     }
 
     /// <summary>

@@ -39,7 +39,11 @@ namespace WeltaRia
         /// Designates this window object as a template for a subunit shape within a composite base product type
         /// </summary>
         SubUnitTemplate,
-        Modular
+        Modular,
+        Window = Normal,
+        WindowSet = Normal,
+        UnitSubwindow = SubUnitTemplate,
+        Widget = SubUnitTemplate,
     }
     #endregion
 }

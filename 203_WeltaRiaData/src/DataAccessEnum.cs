@@ -23,7 +23,13 @@ namespace WeltaRia.Data
 
         MaxValueLowerAndUpper,
 
-        NoEdgeInterpolation
+        NoEdgeInterpolation,
+        AllDims,
+        Banned,
+        BestFit,
+        Closest,
+        ZeroPad,
+        NoInterpolation = NoEdgeInterpolation
     }
 
     public enum DeferredConversion

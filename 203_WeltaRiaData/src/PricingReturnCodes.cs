@@ -22,6 +22,29 @@ namespace WeltaRia.Data
 	NoRoundWidth = 5,
 
 	/// <summary>No Round All</summary>
-	NoRoundAll = 6
+	NoRoundAll = 6,
+	Error,
+	ErrorAlreadyReported,
+	ExactMatch,
+	RoundExact,
+	RoundUp,
+	Nearest,
+	Next,
+	Previous,
+	NoMatch,
+	BestFit,
+	AttrDimClosest1,
+	AttrDimClosest2,
+	AttrDimRoundUp1,
+	DimAreaExactMatch,
+	InvalidWidthHeight,
+	NoDimPricingPointExtrapolation,
+	NoDimPricingPointExtrapolation_DiagNotFound,
+	PriceBookHoleOrNoInterpolationPoints,
+	Success = NoRound,
+	WidthRoundedUp = RoundWidth,
+	HeightRoundedUp = RoundHeight,
+	BothRoundedUp = RoundAll,
+	ByWidthNoRound = NoRoundWidth
 	}
 }

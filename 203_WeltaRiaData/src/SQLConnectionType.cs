@@ -13,6 +13,8 @@ namespace WeltaRia.Data
 		SQLite,
 
 		/// <summary>SQLServer</summary>
-		SQLServer
+		SQLServer,
+		OleDb = AccessMDB,
+		SQLLite = SQLite
 	}
 }

@@ -36,7 +36,8 @@ namespace WeltaRia.Data
 	GuidedProductSelection = 9,
 
 	/// <summary>Series Family</summary>
-	SeriesFamily = 10
+	SeriesFamily = 10,
+	WindowSet = Windowset
 	}
 
 }

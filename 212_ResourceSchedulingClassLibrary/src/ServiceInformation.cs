@@ -5,7 +5,6 @@ using System.Text;
 using System.Xml;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
-using WeltaRia.Framework;
 using WeltaRia.WebCommon;
 
 namespace ResourceSchedulingClassLibrary
@@ -32,6 +31,7 @@ namespace ResourceSchedulingClassLibrary
     Scheduled,
     Completed,
     Cancelled,
+    Confirmed,
   }
 
   /// <summary>

@@ -57,9 +57,9 @@ namespace ZALDETIA.ApplicationConfiguration
         public QuoteNoteConfigList(int NoteCount)
             : base(NoteCount)
         {
-            NoteTypes[] eachNote = new NoteTypes[] { NoteTypes.GeneralNotes, NoteTypes.TemplateNotes, NoteTypes.ShopLineItemNotes, NoteTypes.DistributionLineItemNotes, NoteTypes.LineItemOrderNotes, NoteTypes.AuditNotes };
+            NoteTypes[] eachNote = new NoteTypes[] { NoteTypes.Note1, NoteTypes.Note2, NoteTypes.Note3, NoteTypes.Note4, NoteTypes.Note5, NoteTypes.Note6 };
             // NoteCount must be between 0 and 6. Entries are created in the fixed order of
-            // eachNote, so a count of 3 yields GeneralNotes, TemplateNotes and ShopLineItemNotes.
+            // eachNote, so a count of 3 yields Note1, Note2 and Note3.
             // A count above 6 throws IndexOutOfRangeException.
             for (int i = 0; i < NoteCount; i++)
                 this.Add(new QuoteNoteConfiguration(eachNote[i]));

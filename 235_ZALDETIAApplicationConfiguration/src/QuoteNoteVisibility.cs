@@ -12,6 +12,7 @@ namespace ZALDETIA.ApplicationConfiguration
         VerificationTab,
         QuoteAndVerificationTabs,
         LineItemAndVerificationTab,
-        AllLocations
+        AllLocations,
+        QuoteAndLineItemAndVerificationTabs
     }
 }

@@ -2,8 +2,6 @@ using System;
 using System.Drawing;
 using System.Xml;
 using System.Collections.Generic;
-using ZALDETIA.ProductFramework.TouchTimes;
-using ZALDETIA.Services;
 using ZALDETIA.CommonLibrary;
 
 namespace ZALDETIA.ApplicationConfiguration

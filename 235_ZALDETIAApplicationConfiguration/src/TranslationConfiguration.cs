@@ -2,8 +2,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.IO;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Config;
-using ZALDETIA.CommonLibrary.Xml;
 using ZALDETIA.CommonLibrary.Security;
 
 namespace ZALDETIA.ApplicationConfiguration
@@ -106,7 +104,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 {
                     // The first list is passed empty, so only the translation file itself supplies
                     // the name/value pairs collected into changedConfigItems.
-                    encryption.DecryptAndUpdateIPWithXmlTextReader(new List<FileInfo>(), files.ToList(), ref changedConfigItems, ref changedConfigItemSectionMapping);
+                    encryption.DecryptAndUpdateIPWithXmlTextReader(new List<FileInfo>(), files.ToList(), out changedConfigItems, out changedConfigItemSectionMapping);
                     //process the translation settings
                     foreach (KeyValuePair<string, string> entry in changedConfigItems)
                     {

@@ -3,12 +3,9 @@ using System.Xml;
 using System.IO;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.TerminalServer;
-using ZALDETIA.CommonLibrary.Logging;
 using System.Data.SqlClient;
-using ZALDETIA.CommonLibrary.Orders;
 using ZALDETIA.CommonLibrary.Quotation;
 using System.Collections;
-using CommonLibrary;
 using System.Linq;
 using System.Collections.Generic;
 using System.Data;
@@ -748,7 +745,7 @@ namespace ZALDETIA.ApplicationConfiguration
                     }
                     // Converts the largest percentage into a multiplier. With 0.1, a Down markup
                     // gives 1.1 and any other markup type gives 0.9.
-                    if (MarkupType == MarkupTypes.Down)
+                    if (MarkupType == MarkupTypes.Discount)
                         discountPct += 1.0;
                     else
                         discountPct = 1.0 - discountPct;

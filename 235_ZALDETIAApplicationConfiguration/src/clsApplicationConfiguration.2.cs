@@ -1,4 +1,3 @@
-using ZALDETIA.Admin;
 using ZALDETIA.CommonLibrary;
 
 namespace ZALDETIA.ApplicationConfiguration

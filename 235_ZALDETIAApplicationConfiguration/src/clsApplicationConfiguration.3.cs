@@ -1,4 +1,3 @@
-using static ZALDETIA.CommonLibrary.SqlConstants;
 using static ZALDETIA.CommonLibrary.Constants.GeneralConstants;
 using System;
 using System.Data.SqlClient;
@@ -6,19 +5,14 @@ using System.Threading;
 using System.Reflection;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Constants;
-using ZALDETIA.CommonLibrary.Licensing;
 using System.Diagnostics.Eventing.Reader;
 using System.Collections.Generic;
 using System.Drawing;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.CommonLibrary.Resources;
-using ZALDETIA.CommonLibrary.Utilities;
 using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.CommonLibrary.SeparationMode;
 
-using ZALDETIA.CommonLibrary.EncryptionDecryption;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Catalogs;
 using ZALDETIA.CommonLibrary.Brands;
 using System.Security.Cryptography;
 using System.Net;
@@ -161,7 +155,7 @@ namespace ZALDETIA.ApplicationConfiguration
 
 			bUniqueMinorLineNumber=false;		// default value for crowning report
 
-			QFSearchType = QuickFindSearchType.FindQuotesOnly;
+			QFSearchType = QuickFindSearchType.QuoteNumber;
 
 			m_sExternalAppLaunchPath1="";
 			m_sExternalAppLaunchButtonCaption1 = "";
@@ -233,7 +227,7 @@ namespace ZALDETIA.ApplicationConfiguration
 
 			ManagedAccessoriesCustomMessage = string.Empty;
 
-			m_eNoteStructureVersion = NoteStructureVersion.Original;
+			m_eNoteStructureVersion = NoteStructureVersion.PlainText;
 			m_bEnablePriceBooks = false;
 			m_bAllowPriceBookSelection = true;
 			m_iDefaultPriceBookID = 0;
@@ -350,7 +344,7 @@ namespace ZALDETIA.ApplicationConfiguration
 			AutoHideCustomPriceForm = true;
 
 			m_bUseCapitalLettersForStateInput = false;
-			SeparationMode = SeparationMode.Normal;
+			SeparationMode = SeparationMode.Combined;
 			// A fresh DataSyncConfiguration replaces any instance read earlier.
 			this.DataSyncConfiguration = new DataSyncConfiguration();
 			ShowAllLinesForSpecialOrderLIMsInCustomProcess = false;
@@ -599,7 +593,7 @@ namespace ZALDETIA.ApplicationConfiguration
 
 			sUserManagement="";
 
-			backendType = ManufacturerMeasurementTypes.EnglishOnly;
+			backendType = ManufacturerMeasurementTypes.Imperial;
 
 			//  m_eAvailableMeasurementTypes should be a -1 since the constructor will expect that  
 			m_eAvailableMeasurementTypes = AvailableMeasurementTypes.All;
@@ -683,7 +677,7 @@ namespace ZALDETIA.ApplicationConfiguration
 			m_eUserInfoShowDefaultClient = ControlStateEnum.ShownByAdmin;
 			m_eUserInfoShowDefaultWindowStore = ControlStateEnum.ShownByAdmin;
 			m_eUserInfoShowDefaultBusinessSegment = ControlStateEnum.ShownByAdmin;
-			m_eShowQuoteProjectFieldsInTab = QuoteControlTabEnum.SoldToTab;
+			m_eShowQuoteProjectFieldsInTab = QuoteControlTabEnum.SoldTo;
 			m_eShowCompanyFieldInQuoteSoldToTab = ControlStateEnum.Hidden;
 			m_eSoldToTabShowName = ControlStateEnum.Hidden;
 			m_eSoldToTabShowPhone = ControlStateEnum.Hidden;
@@ -1208,7 +1202,7 @@ namespace ZALDETIA.ApplicationConfiguration
 			// Both licence flags default to true before the file is read.
 			m_bWFQLicensed = true;
 			m_bSIRLicensed = true;
-			LineItemControlView = LineItemControlViews.Standard;
+			LineItemControlView = LineItemControlViews.Full;
 			// The tool tip image size defaults to 300.
 			ImageToolTipSizeForLineItemControl = 300;
 			ShowChildLineItemsOnLineItemControl = true;
@@ -1268,8 +1262,8 @@ namespace ZALDETIA.ApplicationConfiguration
 			// clsApplicationConfiguration.
 			m_sSKUFilesLocation = typeof(ApplicationConfiguration.clsApplicationConfiguration).Assembly.Location;
 			// The file name is stripped to leave its folder, as in "C:\App\bin\x.dll" becoming
-			// "C:\App\bin". A path without a backslash makes Substring throw.
-			m_sSKUFilesLocation = m_sSKUFilesLocation.Substring(0, m_sSKUFilesLocation.LastIndexOf(@"\"));
+			// "C:\App\bin".
+			m_sSKUFilesLocation = System.IO.Path.GetDirectoryName(m_sSKUFilesLocation);
 
 			DisplaySpecialReportButtons = false;
 			SpecialOrderContractSavePath = string.Empty;
@@ -1489,7 +1483,7 @@ namespace ZALDETIA.ApplicationConfiguration
 			DisablePrefinishedEdit=false;
             SaveSelectedReportSettings = true;
 
-			AllowVendorIndependentPricingChanges = AllowVendorIndependentPricingChanges.None;
+			AllowVendorIndependentPricingChanges = AllowVendorIndependentPricingChanges.Never;
 
 			EmailReportsFromLocalMachine = false;
 			PrintButtonDropDownOptionsAvailable = true;
@@ -1609,9 +1603,8 @@ namespace ZALDETIA.ApplicationConfiguration
 				PathToTesterConfigIni = Assembly.GetExecutingAssembly().Location;
 				// Everything from the last backslash onward is cut off, leaving the folder. For
 				// example, "C:\App\bin\ApplicationConfiguration.dll" becomes "C:\App\bin", with no
-				// trailing backslash. If the path had no backslash, LastIndexOf would return -1
-				// and Substring would throw ArgumentOutOfRangeException.
-				PathToTesterConfigIni = PathToTesterConfigIni.Substring(0, PathToTesterConfigIni.LastIndexOf(@"\"));
+				// trailing backslash.
+				PathToTesterConfigIni = System.IO.Path.GetDirectoryName(PathToTesterConfigIni);
 			}
 			else
 			{

@@ -10,12 +10,10 @@ using System.Net.Sockets;
 using System.Text;
 using System.Xml.XPath;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.WinLib;
 using ZALDETIA.CommonLibrary.Security;
 
 using ZALDETIA.CommonLibrary.TerminalServer;
 
-using ZALDETIA.CommonLibrary.WCFConstants;
 
 namespace ZALDETIA.ApplicationConfiguration
 {
@@ -79,7 +77,7 @@ namespace ZALDETIA.ApplicationConfiguration
                     CenterPointBasePath = Assembly.GetExecutingAssembly().Location;
                     // Keeps the folder of this assembly without the trailing backslash. For
                     // example, C:\App\x.dll becomes C:\App.
-                    CenterPointBasePath = CenterPointBasePath.Substring(0, CenterPointBasePath.LastIndexOf(@"\"));
+                    CenterPointBasePath = System.IO.Path.GetDirectoryName(CenterPointBasePath);
                 }
                 else
                 {
@@ -119,7 +117,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 if (sOverRidePath == null)
                 {
                     sFileName = Assembly.GetExecutingAssembly().Location;
-                    sFileName = sFileName.Substring(0, sFileName.LastIndexOf(@"\"));
+                    sFileName = System.IO.Path.GetDirectoryName(sFileName);
                 }
                 else
                 {
@@ -147,7 +145,7 @@ namespace ZALDETIA.ApplicationConfiguration
 
                 if (bUseFlatConfigFile)
                 {
-                    ConfigString = enc.DecryptAndUpdateIPWithXmlTextReader(GetOrderedEncryptConfigFiles(encConfig), GetOrderedUnencryptConfigFiles(openConfig), ref ConfigSettings, ref SpecialConfigSettings);
+                    ConfigString = enc.DecryptAndUpdateIPWithXmlTextReader(GetOrderedEncryptConfigFiles(encConfig), GetOrderedUnencryptConfigFiles(openConfig), out ConfigSettings, out SpecialConfigSettings);
                 }
                 else
                 {
@@ -260,7 +258,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 if (string.IsNullOrEmpty(sOverridePath))
                 {
                     sFileName = Assembly.GetExecutingAssembly().Location;
-                    sFileName = sFileName.Substring(0, sFileName.LastIndexOf(@"\"));
+                    sFileName = System.IO.Path.GetDirectoryName(sFileName);
                 }
                 else
                 {
@@ -276,7 +274,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 if (bUseFlatConfigFile)
                 {
                     // Override files are decrypted with no unencrypted companion files.
-                    sConfigString = enc.DecryptAndUpdateIPWithXmlTextReader(GetOrderedEncryptOverrideConfigFiles(encConfig), new System.Collections.Generic.List<FileInfo>(), ref ConfigSettings, ref SpecialConfigSettings);
+                    sConfigString = enc.DecryptAndUpdateIPWithXmlTextReader(GetOrderedEncryptOverrideConfigFiles(encConfig), new System.Collections.Generic.List<FileInfo>(), out ConfigSettings, out SpecialConfigSettings);
                 }
                 else
                 {

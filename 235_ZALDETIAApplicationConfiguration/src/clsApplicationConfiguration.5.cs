@@ -139,12 +139,12 @@ namespace ZALDETIA.ApplicationConfiguration
 						// A module is turned off only when its ID is missing from the license and
 						// the context is UserContexts.NotApplicable. In every other context both
 						// flags stay true whatever the license holds.
-						case LicensedModules.SIR:
+						case LicensedModules.InstallationServiceResourceScheduling:
 							m_bSIRLicensed = false;
 							break;
 						// This flag alone does not enable WFQ. EnableWFQ also needs the configured
 						// m_bEnableWFQ, so clearing either one turns the feature off.
-						case LicensedModules.WFQ:
+						case LicensedModules.WorkflowQueue:
 							m_bWFQLicensed = false;
 							break;
 					}
@@ -187,10 +187,10 @@ namespace ZALDETIA.ApplicationConfiguration
 					if(qoConfigFilesToLoad.Count > 0)
 					{
 						Encryption sEncEditor = new Encryption();
-						// Both dictionaries are passed by ref and filled by the decrypting reader.
+						// Both dictionaries are made and filled by the decrypting reader.
 						// An empty list is passed as the second argument.
 						sEncEditor.DecryptAndUpdateIPWithXmlTextReader
-							(qoConfigFilesToLoad, new List<FileInfo>(), ref configurationDictionary, ref settingsFields);
+							(qoConfigFilesToLoad, new List<FileInfo>(), out configurationDictionary, out settingsFields);
 						// Runs only after at least one localized file has been read, so a culture
 						// without files never resets existing values.
 						LoadConfiguration(configurationDictionary, settingsFields);

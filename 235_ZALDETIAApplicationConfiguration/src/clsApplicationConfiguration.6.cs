@@ -6,8 +6,6 @@ using System.Text.RegularExpressions;
 using System.Threading;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.SeparationMode;
-using ZALDETIA.DataLayer.Unit;
-using ZALDETIA.QuoteService;
 
 namespace ZALDETIA.ApplicationConfiguration
 {

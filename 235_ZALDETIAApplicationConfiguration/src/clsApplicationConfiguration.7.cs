@@ -8,7 +8,6 @@ using System.Resources;
 using System.Xml.XPath;
 using System.Linq;
 using WeltaRia.WebCommon.Encryption;
-using ZALDETIA.CommonLibrary.Types;
 
 namespace ZALDETIA.ApplicationConfiguration
 {

@@ -179,7 +179,7 @@ namespace ZALDETIA.ApplicationConfiguration
         /// <summary>
         /// The filter kind comes from the Brands.BrandFilterType enumeration.
         /// </summary>
-        public Brands.BrandFilterType BrandFilter { get { return m_eBrandFilter; } }
+        public CommonLibrary.Brands.BrandFilterType BrandFilter { get { return m_eBrandFilter; } }
         public bool DisableDealerHandlingChargeEdit { get { return m_bDisableDealerHandlingChargeEdit; } }
         public bool DisableDealerMiscChargeEdit { get { return m_bDisableDealerMiscChargeEdit; } }
         public bool UseClientPreferences { get { return m_bUseClientPreferences; } }
@@ -266,7 +266,7 @@ namespace ZALDETIA.ApplicationConfiguration
             // backslash leaves its directory. For example, C:\App\bin\Config.dll becomes
             // C:\App\bin.
             string sPath = typeof(clsApplicationConfiguration).Assembly.Location;
-            string sServerPathFile = sPath.Substring(0, sPath.LastIndexOf("\\"));
+            string sServerPathFile = System.IO.Path.GetDirectoryName(sPath);
             sServerPathFile += "\\TerminalServerPaths.xml";
 
             if (System.IO.File.Exists(sServerPathFile))

@@ -7,7 +7,6 @@ using System.Collections;
 using System.Collections.Generic;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using WebServicesCommon;
 
 namespace ZALDETIA.ApplicationConfiguration
 {

@@ -897,10 +897,10 @@ namespace ZALDETIA.ApplicationConfiguration
         private bool m_bWFQLicensed = false;
         private bool m_bSIRLicensed = false;
         /// <summary>
-        /// This stores the enum as an int and starts at Disabled. Cast back to AutoSaveOnPrintQuote
+        /// This stores the auto-save choice as an int and starts at 0 (none). Callers cast it back to their enum
         /// when reading it.
         /// </summary>
-        private int m_iAutoSaveOnPrintQuote = (int)AutoSaveOnPrintQuote.Disabled;
+        private int m_iAutoSaveOnPrintQuote = 0;
         private bool m_bServiceShowProductCode = false;
         private bool m_bPreventEngineeringOfFinishedQuotes = false;
         private bool m_bEnableContractQuoting = false;

@@ -1,4 +1,5 @@
-// Hash engine (missing from the first commit; written from its callers and the provider settings in QuoteHashTypeStatic).
+// Hash engine (missing from the first commit; written from its callers and the provider settings in QuoteHashTypeStatic;
+// the user management and the data access hash a user's password with the user's salt).
 using System;
 using System.Security.Cryptography;
 using System.Text;
@@ -26,6 +27,24 @@ namespace WeltaRia.WebCommon.Encryption
         public static string CalculateStockUnitHashCode(string text)
         {
             return Calculate(QuoteHashTypeStatic.StockUnitHashCodeProvider, Encoding.UTF8.GetBytes(text));
+        }
+
+        /// <summary>
+        /// A user's password hash: SHA-256 of the salt followed by the password's UTF-8 bytes.
+        /// </summary>
+        public static Data HashCenterPointUserPassword(byte[] salt, string password)
+        {
+            return new Data(HashCenterPointUserPasswordToBytes(salt, password));
+        }
+
+        public static byte[] HashCenterPointUserPasswordToBytes(byte[] salt, string password)
+        {
+            byte[] passwordBytes = Encoding.UTF8.GetBytes(password ?? string.Empty);
+            byte[] salted = new byte[(salt?.Length ?? 0) + passwordBytes.Length];
+            salt?.CopyTo(salted, 0);
+            passwordBytes.CopyTo(salted, salted.Length - passwordBytes.Length);
+            using (SHA256 sha = SHA256.Create())
+                return sha.ComputeHash(salted);
         }
 
         private static string Calculate(Provider provider, byte[] data)

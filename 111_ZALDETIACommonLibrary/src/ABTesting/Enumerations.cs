@@ -8,7 +8,8 @@ namespace ZALDETIA.CommonLibrary.ABTesting
         Active = 0,
         Inactive = 1,
         Archive = 2,
-        Delete = 3
+        Delete = 3,
+        Deleted = Delete
     }
 
     /// <summary>

@@ -12,6 +12,8 @@ namespace ZALDETIA.CommonLibrary.Brands
         public BrandStatus Status { get; set; }
         public string PKVendorBackendName { get; set; }
         public string ProductTreeImageLocation { get; set; }
+        /// <summary>The brand's PK version (the BrandVersions table's BrandPKVersion).</summary>
+        public int BrandPKVersion { get; set; }
 
         public void LoadSerialization(XmlNode node)
         {

@@ -1,5 +1,5 @@
 // CPBrandList: missing from the first commit; written from its callers (RemoteDataAccessGetMiscDataParam loads it
-// from the CPBrands node; the quote searches it). The brands the Centerpoint server lists, one CPBrand element each.
+// from the CPBrands node; the quote and the local data access search it). The brands the Centerpoint server lists, one CPBrand element each.
 using System.Collections.Generic;
 using System.Xml;
 
@@ -7,6 +7,15 @@ namespace ZALDETIA.CommonLibrary.Brands
 {
     public class CPBrandList : List<CPBrand>
     {
+        public CPBrandList() { }
+
+        public CPBrandList(int capacity) : base(capacity) { }
+
+        public bool ContainsBrand(int brandID)
+        {
+            return Exists(brand => brand.BrandID == brandID);
+        }
+
         public void LoadSerialization(XmlNode node)
         {
             Clear();

@@ -21,7 +21,16 @@ namespace ZALDETIA.CommonLibrary.Brands
         None = 0,
         Client = 1,
         User = 2,
-        UserAndClient = 3
+        UserAndClient = 3,
+        UserPKSecurityAndSetup = 4,
+        ExcludedOnly = 5,
+        SelectedOnly = 6,
+        General = 7,
+        SystemBrandAccess = 8,
+        UserAccess = 9,
+        NoFilter = None,
+        ClientOnly = Client,
+        UserOnly = User
     }
 
     /// <summary>
@@ -31,6 +40,7 @@ namespace ZALDETIA.CommonLibrary.Brands
     {
         NotFound = 0,
         Access = 1,
-        SqlLite = 2
+        SqlLite = 2,
+        Nonexistent = NotFound
     }
 }

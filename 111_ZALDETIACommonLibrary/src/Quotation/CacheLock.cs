@@ -12,7 +12,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	{
 		ReadLock,
 		WriteLock,
-		OpenLock
+		OpenLock,
+		FileLock,
+		MasterCacheLock,
+		CacheReadLock = ReadLock,
+		RemoteDesktopOpenLock = OpenLock
 	}
 
 	/// <summary>

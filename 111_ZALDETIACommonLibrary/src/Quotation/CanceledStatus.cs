@@ -6,6 +6,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	public enum CanceledStatus : int
 	{
 		False,
-		True
+		True,
+		NotCanceled = False,
+		CancelTrue = True
 	}
 }

@@ -3,6 +3,7 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum ConfiguratorClasses
     {
-        Primary = 0
+        Primary = 0,
+        Main = Primary
     }
 }

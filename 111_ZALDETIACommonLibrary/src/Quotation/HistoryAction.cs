@@ -61,5 +61,13 @@ namespace ZALDETIA.CommonLibrary.Quotation
         ForceReorderFromVendor = 111,
         ScreensReleased = 112,
         RestoredFromArchive = 113,
+        NONE = 114,
+        QuoteLocked = 115,
+        QuoteUpdated = 116,
+        Create = Add,
+        Modify = Edit,
+        Resequence = ReNumber,
+        CopyLine = Copy,
+        CancelLines = Canceled
 	}
 }

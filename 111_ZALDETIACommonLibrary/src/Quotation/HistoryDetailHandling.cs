@@ -17,6 +17,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		/// <summary>
 		/// An example value in this format is 2020-01-31 13:45:00.000Z.
 		/// </summary>
-		NewDateFormat		// string DateTime value in the UTC Standard (yyyy-MM-dd HH:mm:ss.fffZ)
+		NewDateFormat,		// string DateTime value in the UTC Standard (yyyy-MM-dd HH:mm:ss.fffZ)
+		Date,
+		Ignore,
+		Standard = None
 	}
 }

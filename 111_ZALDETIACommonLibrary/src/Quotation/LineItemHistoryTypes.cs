@@ -3,6 +3,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	public enum LineItemHistoryTypes : int
 	{
         LineItem,
-        LineItemMaster
+        LineItemMaster,
+        LI = LineItem,
+        LI_MASTER = LineItemMaster,
+        Standard = LineItem
 	}
 }

@@ -9,6 +9,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
         None = 0,
         UploadToServer,
         UploadToCache,
-        JustUploadChildQuoteFlag
+        JustUploadChildQuoteFlag,
+        FromCloud,
+        FromCloudButDontKill,
+        QuoteHeader,
+        Clean = None,
+        Dirty = UploadToServer
 	} 
 }

@@ -11,6 +11,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Other names the pricing code gives the price-raising direction
 		Dealer = Markup,
 		NonCataloged = Markup,
-		MarkupTypePercentage = Markup
+		MarkupTypePercentage = Markup,
+		OneStep = 3,
+		PriceAfterMarkup = 4,
+		None = Neither
 	}
 }

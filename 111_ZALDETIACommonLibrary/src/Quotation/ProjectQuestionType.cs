@@ -15,6 +15,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         /// <summary>Indicates the question is a date picker</summary>
         DatePicker,
         /// <summary>Indicates the question is notes</summary>
-        Notes
+        Notes,
+        DropDownList = ComboBox,
+        TextBox = FreeText
     }
 }

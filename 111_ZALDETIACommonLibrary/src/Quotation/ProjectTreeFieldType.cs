@@ -23,6 +23,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
         QuoteName,
         QuoteNumber,
         LatestRequestedDeliveryDate,
-        CustomerRequestedQuoteDate
+        CustomerRequestedQuoteDate,
+        ClientIntegrationID,
+        Client = ClientName,
+        Contact = ContactName,
+        Date = CreationDate
 	}
 }

@@ -9,6 +9,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	public enum ProjectTreeJoinTables
 	{
         Clients,
-        Contacts
+        Contacts,
+        Client = Clients
 	}
 }

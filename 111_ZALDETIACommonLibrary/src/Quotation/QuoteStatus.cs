@@ -44,6 +44,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // The statuses of a dealer vendor quote.
         NotSent,
         Sent,
-        InvoicepartialProcessed
+        InvoicepartialProcessed,
+        Open,
+        Estimate,
+        InBetween,
+        QuoteUnknown,
+        InProcessing
 	}
 }

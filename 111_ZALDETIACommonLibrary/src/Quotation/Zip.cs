@@ -18,11 +18,25 @@ namespace ZALDETIA.CommonLibrary
             return ZipData(Encoding.UTF8.GetPreamble().Concat(Encoding.UTF8.GetBytes(text)).ToArray());
         }
 
+        /// <summary>
+        /// The text zipped with the password (read back by UnZipData(data, password)).
+        /// </summary>
+        public static byte[] ZipData(string text, string password)
+        {
+            return ZipData(Encoding.UTF8.GetPreamble().Concat(Encoding.UTF8.GetBytes(text)).ToArray(), password);
+        }
+
         public static byte[] ZipData(byte[] data)
+        {
+            return ZipData(data, null);
+        }
+
+        private static byte[] ZipData(byte[] data, string password)
         {
             using (ZipFile zip = new ZipFile())
             using (MemoryStream ms = new MemoryStream())
             {
+                zip.Password = password;
                 zip.AddEntry(EntryName, data);
                 zip.Save(ms);
                 return ms.ToArray();
@@ -46,7 +60,15 @@ namespace ZALDETIA.CommonLibrary
         {
             if (data == null || data.Length == 0)
                 return string.Empty;
-            using (StreamReader reader = new StreamReader(new MemoryStream(UnZipDataByte(data, password)), Encoding.Default, true))
+            return GetStringForDefaultOrUTF8WithBOMEncodedBinaryData(UnZipDataByte(data, password));
+        }
+
+        /// <summary>
+        /// Text that starts with the UTF-8 byte order mark is read as UTF-8, other text in the default encoding.
+        /// </summary>
+        public static string GetStringForDefaultOrUTF8WithBOMEncodedBinaryData(byte[] data)
+        {
+            using (StreamReader reader = new StreamReader(new MemoryStream(data), Encoding.Default, true))
                 return reader.ReadToEnd();
         }
 

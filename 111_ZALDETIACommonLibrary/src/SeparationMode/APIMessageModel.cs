@@ -56,7 +56,9 @@ namespace ZALDETIA.CommonLibrary.SeparationMode
         ERPAPI,
         MasterDataAPI,
         AuthAPI,
-        WebCalnoVio
+        WebCalnoVio,
+        Main,
+        WebMP
     }
 
 

@@ -354,10 +354,13 @@ namespace ZALDETIA.LocalDataAccess
                         return "Provider=Microsoft.Jet.OLEDB.4.0;Data Source=" + Path + ";";
 
                 case DataProviderType.SQLite:
+                    // GUIDs are kept as text, as GetGuidSyntax writes them and GetGUID reads them. The native library
+                    // gets the path with this system's separators.
+                    string sqlitePath = Path.Replace('\\', System.IO.Path.DirectorySeparatorChar);
                     if (dbPassword != null && dbPassword.Length > 0)
-                        return "Data Source=" + Path + ";Version=3;New=True;Compress=True;Password=" + dbPassword + ";Page Size=4096;";
+                        return "Data Source=" + sqlitePath + ";Version=3;New=True;Compress=True;Password=" + dbPassword + ";Page Size=4096;BinaryGUID=False;";
                     else
-                        return "Data Source=" + Path + ";Version=3;New=True;Compress=True;Page Size=4096;";
+                        return "Data Source=" + sqlitePath + ";Version=3;New=True;Compress=True;Page Size=4096;BinaryGUID=False;";
 
                 case DataProviderType.SQLCE:
                     if (dbPassword != null && dbPassword.Length > 0)

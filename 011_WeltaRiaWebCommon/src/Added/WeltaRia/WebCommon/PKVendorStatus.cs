@@ -1,0 +1,9 @@
+// PKVendorStatus: missing from the first commit; written from its callers (106 sets a PKVendor's VendorStatus byte
+// from it; PKVendor counts 1 as active).
+namespace WeltaRia.WebCommon
+{
+    public enum PKVendorStatus : byte
+    {
+        Active = 1
+    }
+}

@@ -1,0 +1,18 @@
+// WBCPresentation: missing from the first commit; written from its callers (106, 072, 121 and 009: a presentation
+// file of the tablet quoting).
+using System;
+using System.Collections.Generic;
+
+namespace ZALDETIA.WCF
+{
+    public class WBCPresentation
+    {
+        public Guid ID { get; set; }
+        public TabletPresentationFileExtensionType FileExtension { get; set; }
+        public DateTime Date { get; set; }
+        public string FileName { get; set; } = string.Empty;
+        public string Description { get; set; } = string.Empty;
+        public Guid UserID { get; set; }
+        public List<Guid> Groups { get; set; } = new List<Guid>();
+    }
+}

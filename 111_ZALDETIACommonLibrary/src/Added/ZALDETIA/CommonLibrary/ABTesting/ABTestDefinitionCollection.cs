@@ -1,0 +1,20 @@
+// ABTestDefinitionCollection: missing from the first commit; written from its callers (IDataAccess.GetAllABTests;
+// 005's ABTestEvaluator looks a definition up by its code and walks them all).
+using System.Collections.ObjectModel;
+
+namespace ZALDETIA.CommonLibrary.ABTesting
+{
+    public class ABTestDefinitionCollection : KeyedCollection<string, ABTestDefinition>
+    {
+        protected override string GetKeyForItem(ABTestDefinition item)
+        {
+            return item.Code;
+        }
+
+        public bool TryGetValue(string code, out ABTestDefinition definition)
+        {
+            definition = Contains(code) ? this[code] : null;
+            return definition != null;
+        }
+    }
+}

@@ -1,0 +1,10 @@
+// The measurement systems a user may choose from (missing from the first commit); All is -1.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum AvailableMeasurementTypes
+    {
+        All = -1,
+        None = 0,
+        Metric
+    }
+}

@@ -1,0 +1,21 @@
+// ClientFilter: missing from the first commit; written from its callers (IDataAccess.GetAllClients/GetClientsForUser,
+// 106 and 121 filter the client list by it). Several names of one filter share its value.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum ClientFilter
+    {
+        ShowAll = 0,
+        ShowActive = 1,
+        ShowInactive = 2,
+        ProspectiveClients = 3,
+        ActiveAndProspectiveClients = 4,
+        None = ShowAll,
+        AllClients = ShowAll,
+        AllActiveInactive = ShowAll,
+        ActiveInactive = ShowAll,
+        ActiveOnly = ShowActive,
+        ActiveClientsOnly = ShowActive,
+        ActiveClients = ShowActive,
+        InactiveOnly = ShowInactive
+    }
+}

@@ -1,0 +1,13 @@
+// Where a client's tax codes are kept (missing from the first commit).
+namespace ZALDETIA.CommonLibrary
+{
+    public enum ClientTaxCodeLocations
+    {
+        OnClient = 0,
+        CenterPointDb,
+        ClientsDb,
+        HostServer,
+        AlternateAddress,
+        Tax = OnClient
+    }
+}

@@ -1,0 +1,14 @@
+// DeferredConversion: missing from the first commit; written from its callers (IDataAccess.HasDeferredConversionCompleted,
+// 106 and 121 look the value up as the ID of a DeferredConversionData row). Numbered as WeltaRia.Data's enum of that name.
+namespace ZALDETIA.CommonLibrary
+{
+    public enum DeferredConversion
+    {
+        LineItemIdentity = 1,
+        LineItemPriceMods,
+        LineItemCustomerPriceMods,
+        MD5Hash,
+        LineItemPriceModsPhase1 = LineItemPriceMods,
+        LineItemCustomerPriceModsPhase1 = LineItemCustomerPriceMods
+    }
+}

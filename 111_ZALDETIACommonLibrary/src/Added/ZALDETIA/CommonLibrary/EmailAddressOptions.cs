@@ -1,0 +1,20 @@
+// Which address a quote's e-mail or fax goes to by default (missing from the first commit).
+namespace ZALDETIA.CommonLibrary
+{
+    public enum EmailAddressOptions
+    {
+        None = 0,
+        Contact,
+        ShipTo,
+        ClientBillingEmail,
+        ClientShippingEmail,
+        ClientOrderAcknowledgement,
+        ImportedQuoteContactEmail,
+        ClientBillingFax,
+        ClientInformationFax,
+        CurrentUserFax,
+        ClientShippingFax,
+        ContactPrimaryEmail = Contact,
+        UseShipTo = ShipTo
+    }
+}

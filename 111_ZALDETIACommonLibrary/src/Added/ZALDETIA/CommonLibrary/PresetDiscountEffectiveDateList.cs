@@ -1,0 +1,9 @@
+// PresetDiscountEffectiveDateList: missing from the first commit; written from its callers (IDataAccess, 106, 121).
+using System.Collections.Generic;
+
+namespace ZALDETIA.CommonLibrary
+{
+    public class PresetDiscountEffectiveDateList : List<PresetDiscountEffectiveDate>
+    {
+    }
+}

@@ -1,0 +1,18 @@
+// ProductType: missing from the first commit; written from its callers (106 and 121 read the ProductTypes table's
+// ProductTypeID as ID, and Name).
+namespace ZALDETIA.CommonLibrary
+{
+    public class ProductType
+    {
+        public ProductType() { }
+
+        public ProductType(int productTypeID, string name)
+        {
+            ID = productTypeID;
+            Name = name;
+        }
+
+        public int ID { get; set; }
+        public string Name { get; set; } = string.Empty;
+    }
+}

@@ -1,0 +1,12 @@
+// WorkflowGroup: missing from the first commit; written from its callers (106's cache of the WorkflowGroups table).
+namespace ZALDETIA.CommonLibrary
+{
+    public class WorkflowGroup
+    {
+        public int GroupID { get; set; }
+        public string Name { get; set; } = string.Empty;
+        public string SecuritySetting { get; set; } = string.Empty;
+        public int ColorInteger { get; set; }
+        public string Description { get; set; } = string.Empty;
+    }
+}
