@@ -240,6 +240,18 @@ namespace WeltaRia.WebCommon
         /// Markup Value field value for the Two Step Company areas that can be Discounts OR Markups (like the Product Type markups).
         /// </summary>
         Neither,
+        /// <summary>
+        /// No markup type: stored as NULL.
+        /// </summary>
+        NA,
+        /// <summary>
+        /// The company's markups are amounts, not percentages.
+        /// </summary>
+        Amount,
+        /// <summary>
+        /// The company's areas have different markup types.
+        /// </summary>
+        Different,
     }
 
     public enum TwoStepCompanyMarkupPriceTypes
@@ -252,6 +264,8 @@ namespace WeltaRia.WebCommon
         DealerPrice,
         ListPrice,
         TwoStepPrice,
+        NA = NotSet,
+        SellPrice,
     }
 
     public interface IOwnedDataSerializable

@@ -45,7 +45,9 @@ namespace ZALDETIA.IDataAccess
         Sucess,
         InvalidToken,
         InvalidSecurity,
-        InvalidEncryption
+        InvalidEncryption,
+        AuthFailed,
+        ExpiredToken
     }
 
     public enum LocalConversion

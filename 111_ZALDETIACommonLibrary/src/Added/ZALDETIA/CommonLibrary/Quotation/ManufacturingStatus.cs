@@ -1,0 +1,10 @@
+// ManufacturingStatus: missing from the first commit; written from its callers. The values of a line item's
+// ManufacturingStatus number (an int on clsLineItem): 0 none yet, 2 manufactured (the line item control shows 2 so).
+namespace ZALDETIA.CommonLibrary.Quotation
+{
+    public enum ManufacturingStatus
+    {
+        NotYetManufactured = 0,
+        Manufactured = 2
+    }
+}
