@@ -17,7 +17,6 @@ using ZALDETIA.DealerIntegration.Framework;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.Messaging;
 using MindFusion.Scheduling;
 
 namespace ZALDETIA.IDataAccess
@@ -647,8 +646,8 @@ namespace ZALDETIA.IDataAccess
     public abstract ZALDETIA.CommonLibrary.VersionFilterRuleList GetBrandVersionFilteringRules(Guid ClientID, ZALDETIA.CommonLibrary.VersionType RuleType);
     public abstract bool PKBrandHasDLLListFile(Guid ConfiguratorID, int PKVersion, int BrandID);
     public abstract void MarkPKBrandVersionsForPurging();
-    public abstract ZALDETIA.CommonLibrary.Brands.PKBrandDependenciesList GetPKVersionsForPurge(List<int> versionsToCheck, bool brandSpecific);
-    public abstract ZALDETIA.CommonLibrary.Brands.PKBrandDependenciesList GetPKDependencies(int ConfiguratorType, int PKVersion, List<int> BrandsToCheck);
+    public abstract ZALDETIA.AutoloaderLib.PKBrandDependenciesList GetPKVersionsForPurge(List<int> versionsToCheck, bool brandSpecific);
+    public abstract ZALDETIA.AutoloaderLib.PKBrandDependenciesList GetPKDependencies(int ConfiguratorType, int PKVersion, List<int> BrandsToCheck);
     public abstract string GetPKVersionComment(Guid VersionID);
     #endregion
     public abstract bool GetClientPORequired(Guid ClientID);

@@ -22,7 +22,7 @@ namespace ZALDETIA.RemoteDataAccess
         public Guid UserID { get; set; }
         public string UserName { get; set; }
         public DateTime AcquiredDate { get; set; }
-        public IDataAccess.LockToRecordList LockToRecords { get; set; }
+        public LockToRecordList LockToRecords { get; set; }
 
         public string GetSerialization()
         {
@@ -47,7 +47,7 @@ namespace ZALDETIA.RemoteDataAccess
                     writer.WriteString(ID.ToString());
                     writer.WriteEndElement();
                 }
-                if (Type != LockTypes.Unknown)
+                if (Type != LockTypes.NotSet)
                 {
                     writer.WriteStartElement("Type");
                     // The lock type goes out as its integer value and is cast back on load.
@@ -168,7 +168,7 @@ namespace ZALDETIA.RemoteDataAccess
                                 // earlier load do not pile up.
                                 if (this.LockToRecords == null)
                                 {
-                                    this.LockToRecords = new IDataAccess.LockToRecordList();
+                                    this.LockToRecords = new LockToRecordList();
                                 }
                                 else
                                 {
@@ -181,7 +181,7 @@ namespace ZALDETIA.RemoteDataAccess
                                     // throws. An id that does not parse leaves RecordID at its
                                     // default, but the Guid is still required.
                                     string[] record = records[recordsIndex].Split(':');
-                                    IDataAccess.LockToRecord oLockToRecord = new IDataAccess.LockToRecord();
+                                    LockToRecord oLockToRecord = new LockToRecord();
                                     if (int.TryParse(record[0], out leanInt32))
                                     {
                                         oLockToRecord.RecordID = leanInt32;

@@ -2,6 +2,7 @@ using System.Collections.Generic;
 using System.IO;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.WebCommon;
+using ZALDETIA.CommonLibrary.UI;
 
 namespace ZALDETIA.RemoteDataAccess
 {

@@ -6,9 +6,7 @@ using System.Text;
 using System.Diagnostics;
 using System.Collections.Generic;
 
-using ZALDETIA.LanguageTools;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Messaging;
 
 namespace ZALDETIA.RemoteDataAccess
 {

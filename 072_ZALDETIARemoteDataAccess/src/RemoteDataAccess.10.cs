@@ -8,19 +8,15 @@ using System.Xml;
 using System.Xml.Serialization;
 
 using ZALDETIA.User;
-using ZALDETIA.Security;
 using WeltaRia.WebCommon;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.RemoteDataAccess.sQuote;
-using ZALDETIA.RemoteDataAccess.sPackages;
 using ZALDETIA.RemoteDataAccess.sParadigmPlus;
-using ZALDETIA.RemoteDataAccess.Resourcing;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.MessageOfTheDay;
-using ZALDETIA.CommonLibrary.PKBusinessLogic;
 using System.Threading;
 
 namespace ZALDETIA.RemoteDataAccess

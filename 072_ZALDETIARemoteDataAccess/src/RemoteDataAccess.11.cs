@@ -11,7 +11,6 @@ using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.ApplicationConfiguration;
 using WeltaRia.WebCommon;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using ZALDETIA.RemoteDataAccess.sQuote;
 using ZALDETIA.RemoteDataAccess.sParadigmPlus;
 using ZALDETIA.CommonLibrary.Preferences;
@@ -19,7 +18,7 @@ using ZALDETIA.CommonLibrary.Preferences;
 
 namespace ZALDETIA.RemoteDataAccess
 {
-    public partial class RemoteDataAccess : ZALDETIA.IDataAccess.IRemoteDataAccess, ZALDETIA.IDataAccess.IPKTestDataAccess, ZALDETIA.IDataAccess.IResourceSchedulingDataAccess
+    public partial class RemoteDataAccess : IRemoteDataAccess, ZALDETIA.IDataAccess.IPKTestDataAccess, ZALDETIA.IDataAccess.IResourceSchedulingDataAccess
     {
         #region Accessory Management
         /// <summary>

@@ -9,42 +9,24 @@ using System.IO;
 using System.Xml.Serialization;
 using System.Globalization;
 
-using MindFusion.Common;
 
 using ZALDETIA;
-using ZALDETIA.Language;
 using Ionic.Zip;
 using ZALDETIA.User;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.ChangeEvents;
-using ZALDETIA.CommonLibrary.Changes;
-using ZALDETIA.CommonLibrary.JobTimers;
-using ZALDETIA.CommonLibrary.LineItemList;
-using ZALDETIA.CommonLibrary.Notes;
-using ZALDETIA.CommonLibrary.ParadigmChanges;
-using ZALDETIA.CommonLibrary.PK;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.CommonLibrary.ProfiledQuote;
-using ZALDETIA.CommonLibrary.ProfiledQuote.ContractorQuote.Delta;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Quotation.UsageFactors;
-using ZALDETIA.CommonLibrary.QuoteAdvisories;
-using ZALDETIA.CommonLibrary.SCM;
-using ZALDETIA.CommonLibrary.Groups;
-using ZALDETIA.CommonLibrary.QuoteGroups;
 
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.ActionPlan.CommonLibrary;
 using ZALDETIA.RemoteDataAccess.sQuote;
 using ZALDETIA.RemoteDataAccess.sParadigmPlus;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.IRemoteDataAccess;
 using WeltaRia.WebCommon;
 using ReturnCodes = WeltaRia.WebCommon.ReturnCodes;
 
 namespace ZALDETIA.RemoteDataAccess
 {
-	public partial class RemoteDataAccess : ZALDETIA.IRemoteDataAccess.IRemoteDataAccess, ZALDETIA.IDataAccess.IPKTestDataAccess
+	public partial class RemoteDataAccess : IRemoteDataAccess, ZALDETIA.IDataAccess.IPKTestDataAccess
 		, ZALDETIA.IDataAccess.IResourceSchedulingDataAccess
     {
 		/// <summary>

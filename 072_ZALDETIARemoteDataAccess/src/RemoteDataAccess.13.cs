@@ -14,13 +14,9 @@ using ZALDETIA.RemoteDataAccess.sParadigmPlus;
 using ZALDETIA.RemoteDataAccess.sQuote;
 using ZALDETIA.IDataAccess;
 
-using ZALDETIA.Debug;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.BusinessLogic.QueuePK;
-using ZALDETIA.BusinessLogic.Resources;
-using ZALDETIA.CommonLibrary.Searching;
 using ZALDETIA.User;
 
 namespace ZALDETIA.RemoteDataAccess

@@ -10,7 +10,6 @@ using System.Web.Services.Protocols;
 
 using WeltaRia.WebCommon;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Common;
 using ZALDETIA.IDataAccess;
 
 using ResourceSchedulingClassLibrary;

@@ -12,7 +12,7 @@ namespace ZALDETIA.RemoteDataAccess
     /// It works as a data access layer that retrieves data from database on a remote
     /// server.
     /// </summary>
-    public partial class RemoteDataAccess : ZALDETIA.IDataAccess.IRemoteDataAccess, IPKTestDataAccess, ZALDETIA.IDataAccess.IResourceSchedulingDataAccess
+    public partial class RemoteDataAccess : IRemoteDataAccess, IPKTestDataAccess, ZALDETIA.IDataAccess.IResourceSchedulingDataAccess
     {
 
         #region IRemoteDataAccess Member

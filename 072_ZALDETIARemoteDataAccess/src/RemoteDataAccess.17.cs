@@ -16,7 +16,7 @@ using MindFusion.Scheduling;
 
 namespace ZALDETIA.RemoteDataAccess
 {
-   public partial class RemoteDataAccess : IRemoteDataAccess, IDataAccess.IPKTestDataAccess, IDataAccess.IResourceSchedulingDataAccess
+   public partial class RemoteDataAccess : IRemoteDataAccess, ZALDETIA.IDataAccess.IPKTestDataAccess, ZALDETIA.IDataAccess.IResourceSchedulingDataAccess
    {
         #region TouchTimes
         /// <summary>

@@ -9,11 +9,9 @@ using System.Reflection;
 using System.Collections.Generic;
 using System.Linq;
 
-using ZALDETIA.DebugLibrary;
 using WeltaRia.WebCommon;
 using ZALDETIA.User;
 
-using WeltaRia.WebSettings;
 
 using ZALDETIA.RemoteDataAccess.sAutoloader;
 

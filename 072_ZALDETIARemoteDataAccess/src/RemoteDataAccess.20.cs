@@ -6,7 +6,6 @@ using System.Web.Services.Protocols;
 
 using WeltaRia.WebCommon;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.Components.ROData.ROGenericContainers;
 
 using Ionic.Zip;
 

@@ -10,34 +10,16 @@ using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.UpdatePKBusinessLogic;
-using Comp = ZALDETIA.RemoteDataAccess.sParadigmPlus.Company;
 using Library = ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.GroundsKeepingConfigurator;
-using ZALDETIA.CommonLibrary.GroundsKeepingConfigurator.LiftStation;
-using ZALDETIA.CommonLibrary.GroundsKeepingConfigurator.Lift;
-using ZALDETIA.CommonLibrary.GroundsKeepingConfigurator.Doors;
-using ZALDETIA.CommonLibrary.GroundsKeepingConfigurator.GKWindows;
-using ZALDETIA.CommonLibrary.GroundsKeepingConfigurator.Partitions;
-using ZALDETIA.CommonLibrary.GroundsKeepingConfigurator.HardwareSet;
 using ZALDETIA.RemoteDataAccess.sQuote;
-using gkConfigStationConfiguration = ZALDETIA.CommonLibrary.GroundsKeepingConfigurator.LiftStation.Configuration;
-using gkConfigLiftConfiguration = ZALDETIA.CommonLibrary.GroundsKeepingConfigurator.Lift.Configuration;
-using gkConfigDoorConfiguration = ZALDETIA.CommonLibrary.GroundsKeepingConfigurator.Doors.Configuration;
-using gkConfigWindowConfiguration = ZALDETIA.CommonLibrary.GroundsKeepingConfigurator.GKWindows.Configuration;
-using gkConfigPartitionConfiguration = ZALDETIA.CommonLibrary.GroundsKeepingConfigurator.Partitions.Configuration;
 
 namespace ZALDETIA.RemoteDataAccess
 {
     using System.Runtime.InteropServices.WindowsRuntime;
     using ZALDETIA.CommonLibrary.ABTesting;
-    using ZALDETIA.CommonLibrary.Internationalization;
-    using ZALDETIA.CommonLibrary.Membership;
     using ZALDETIA.CommonLibrary.NameValue;
-    using ZALDETIA.IRemoteDataAccess;
     using WeltaRia.WebCommon;
-    using ZALDETIA.RemoteDataAccess.SharePoint;
     using ZALDETIA.WCF;
-    using MindFusion.Common.Extension;
     using Document = System.Xml.XmlDocument;
 
     public partial class RemoteDataAccess : IRemoteDataAccess, ZALDETIA.IDataAccess.IPKTestDataAccess, ZALDETIA.IDataAccess.IResourceSchedulingDataAccess

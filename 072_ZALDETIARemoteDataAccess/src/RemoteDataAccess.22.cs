@@ -7,7 +7,6 @@ using ZALDETIA.RemoteDataAccess.sQuote;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using Ionic.Zip;
-using MindFusion.Common;
 using System.ComponentModel;
 using System.Data.SqlClient;
 using System.Security;

@@ -5,8 +5,6 @@ using System.Web.Services;
 using System.Web.Services.Protocols;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.WebCommon;
-using ZALDETIA.ResourceScheduling;
-using UPShopping = ZALDETIA.UpdatePKBusinessLogic.clsGetParadigmPlusShoppingCart;
 using System.Timers;
 
 namespace ZALDETIA.RemoteDataAccess
@@ -14,7 +12,7 @@ namespace ZALDETIA.RemoteDataAccess
 	/// <summary>
 	/// Summary description for RemoteDataAccess.
 	/// </summary>
-	public partial class RemoteDataAccess : IDataAccess.IRemoteDataAccess, IDataAccess.IPKTestDataAccess, IDataAccess.IResourceSchedulingDataAccess
+	public partial class RemoteDataAccess : IRemoteDataAccess, ZALDETIA.IDataAccess.IPKTestDataAccess, ZALDETIA.IDataAccess.IResourceSchedulingDataAccess
 	{
 		#region Working with Client Installers
 		#region Client Installer

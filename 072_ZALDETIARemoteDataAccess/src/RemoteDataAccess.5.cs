@@ -1,25 +1,20 @@
 using System;
 using System.Collections;
 using System.Globalization;
-using ZALDETIA.CommonLibrary.Tunit;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.RemoteDataAccess.sQuote;
 using WeltaRia.WebCommon;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.ResourceSchedulingData;
 using WeltaRia.WebCommon.Encryption;
-using ZALDETIA.CommonLibrary.Application;
 using System.IO;
 using ZALDETIA.RemoteDataAccess.sParadigmPlus;
 using System.Net;
 using System.Threading;
 using System.Collections.Generic;
-using ZALDETIA.CommonLibrary.QUnit;
 using ZALDETIA.UpdatePKBusinessLogic;
 using System.Web.Services.Protocols;
-using ZALDETIA.RemoteDataAccess.JSsRailstar;
 using ReturnCodes = WeltaRia.WebCommon.ReturnCodes;
 
 namespace ZALDETIA.RemoteDataAccess

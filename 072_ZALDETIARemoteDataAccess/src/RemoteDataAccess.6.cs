@@ -2,7 +2,6 @@ using System;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.DataAccess;
 
 using ZALDETIA.User;
 using WeltaRia.WebCommon;
@@ -14,7 +13,7 @@ namespace ZALDETIA.RemoteDataAccess
     /// <summary>
     /// Description of RemoteDataAccess.
     /// </summary>
-    public partial class RemoteDataAccess : IDataAccess.IRemoteDataAccess, IDataAccess.IPKTestDataAccess, IDataAccess.IResourceSchedulingDataAccess
+    public partial class RemoteDataAccess : IRemoteDataAccess, ZALDETIA.IDataAccess.IPKTestDataAccess, ZALDETIA.IDataAccess.IResourceSchedulingDataAccess
     {
         #region Fill Methods
 

@@ -7,31 +7,14 @@ using System.Web.Services.Protocols;
 using System.Xml;
 using System.Globalization;
 using WeltaRia.WebCommon;
-using ZALDETIA.BusinessLogic.ResourceScheduling;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.ApplicationLogging;
-using ZALDETIA.CommonLibrary.Calendar;
-using ZALDETIA.CommonLibrary.FSMDocGeneration;
 using ZALDETIA.CommonLibrary.DealerVendor;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Delivery;
-using ZALDETIA.CommonLibrary.Delivery.OrderChecker;
-using ZALDETIA.CommonLibrary.Holds;
-using ZALDETIA.CommonLibrary.PQA;
-using ZALDETIA.CommonLibrary.QuotationAudit;
-using ZALDETIA.CommonLibrary.QuotingTM;
-using ZALDETIA.CommonLibrary.MPSLine;
-using ZALDETIA.CommonLibrary.Bulletins;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.RemoteDataAccess.sParadigmPlus;
-using ZALDETIA.RemoteDataAccess.sScheduling;
-using ZALDETIA.RemoteDataAccess.sPKTest;
 using ZALDETIA.RemoteDataAccess.sQuote;
-using ZALDETIA.RemoteDataAccess.sTCM;
-using ZALDETIA.RemoteDataAccess.sUpdatePK;
-using ZALDETIA.RemoteDataAccess.sClientActivity;
 
 namespace ZALDETIA.RemoteDataAccess
 {

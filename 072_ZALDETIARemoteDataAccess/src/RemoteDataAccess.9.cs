@@ -9,15 +9,12 @@ using System.Globalization;
 using Ionic.Zip;
 using ZALDETIA.User;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Installations;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.CommonFunctions;
 using ZALDETIA.IDataAccess;
 using UpdatePKBusinessLogic;
 using Calendar;
 using ResourceSchedulingClassLibrary;
-using WeltaRia.Utility;
 using WeltaRia.WebCommon;
 
 namespace ZALDETIA.RemoteDataAccess

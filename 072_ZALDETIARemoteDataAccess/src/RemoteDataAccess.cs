@@ -1,11 +1,9 @@
 using System;
 using System.Collections;
 using System.Data.Odbc;
-using ZALDETIA.DataServices;
 using WeltaRia.WebCommon;
 using System.IO;
 using MindFusion.Scheduling;
-using MindFusion.Scheduling.Odbc;
 using System.Xml;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
@@ -15,7 +13,6 @@ using ZALDETIA.IDataAccess;
 using Proxy = ZALDETIA.RemoteDataAccess.sParadigmPlus;
 using WebCommon = WeltaRia.WebCommon;
 using System.Web.Services.Protocols;
-using ZALDETIA.RemoteDataAccess.sAutoLoader;
 using System.Xml.Schema;
 using Ionic.Zip;
 
@@ -30,7 +27,7 @@ namespace ZALDETIA.RemoteDataAccess
 
     #endregion Delegates
 
-    public partial class RemoteDataAccess : ZALDETIA.IDataAccess.IRemoteDataAccess, ZALDETIA.IDataAccess.IPKTestDataAccess, ZALDETIA.IDataAccess.IResourceSchedulingDataAccess
+    public partial class RemoteDataAccess : IRemoteDataAccess, ZALDETIA.IDataAccess.IPKTestDataAccess, ZALDETIA.IDataAccess.IResourceSchedulingDataAccess
     {
         #region Members
 

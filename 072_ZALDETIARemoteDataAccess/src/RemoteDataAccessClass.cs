@@ -6,7 +6,6 @@ using ZALDETIA.ApplicationConfiguration;
 using System.Web.Services;
 using System.Web.Services.Protocols;
 using ZALDETIA.User;
-using WeltaRia.Core;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.IDataAccess;
 using WeltaRia.WebCommon;

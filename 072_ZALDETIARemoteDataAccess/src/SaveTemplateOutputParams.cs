@@ -5,9 +5,7 @@ using System.Globalization;
 using System.Text;
 using System.Diagnostics;
 
-using ZALDETIA.LanguageTools;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Messaging;
 
 namespace ZALDETIA.RemoteDataAccess
 {

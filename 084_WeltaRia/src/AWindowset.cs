@@ -16,7 +16,7 @@ namespace WeltaRia
 	/// model's callers use it; Windowset implements it. Its members are those that Windowset overrides.
 	/// The questions of a windowset are its layout questions, so it tracks their changes for the loaders.
 	/// </summary>
-	public abstract class AWindowset : MarshalByRefObject, ICloneable, IMulled, ITrackQuestionChanges2
+	public abstract class AWindowset : MarshalByRefObject, ICloneable, IMulled, ITrackQuestionChanges2, ZALDETIA.CommonLibrary.ProductGroups.ProductGroupInterface
 	{
 		public abstract object Clone();
 		public abstract AWindowset Clone(Data.IDataAccess dataAccess);

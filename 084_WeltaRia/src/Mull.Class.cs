@@ -77,6 +77,10 @@ namespace WeltaRia
         public AnswerList Answers { get; set; } = new AnswerList();
         public MullOption SelectedMullOption { get; set; }
         public List<MullOption> MullOptions { get; set; } = new List<MullOption>();
+        /// <summary>Mull option ID to the List&lt;int&gt; of its question IDs.</summary>
+        public System.Collections.Hashtable MullOptionToQuestions { get; set; }
+        /// <summary>Whether the mull's sizes are converted to the user's unit of measure.</summary>
+        public bool ConvertUOM { get; set; }
         public ExtensibleMullQuestionList Questions { get; set; } = new ExtensibleMullQuestionList();
 
         public MulledList LeftWindows { get; set; } = new MulledList();

@@ -26,6 +26,12 @@ namespace WeltaRia
         /// <summary>A copy of another brand's settings, then loaded for this brand.</summary>
         public ParadigmPlusAppConfig(ParadigmPlusAppConfig source, int brandID)
         {
+            CopyAndAddReferenceBrand(source, brandID);
+        }
+
+        /// <summary>Takes source's settings, then reads the configuration file for brandID over them.</summary>
+        public void CopyAndAddReferenceBrand(ParadigmPlusAppConfig source, int brandID)
+        {
             m_sConfigFile = source.m_sConfigFile;
             foreach (PropertyInfo p in GetType().GetProperties())
                 if (p.CanWrite) p.SetValue(this, p.GetValue(source, null), null);
@@ -73,13 +79,18 @@ namespace WeltaRia
         public bool SetParentWindowsetOnLoad { get; set; }
         public bool AllowLooks { get; set; }
         public bool WindowGrilleAppsAndGrillePatternsContainGenericObjects { get; set; }
-        public bool SharedDatabasesForTerminalServices { get; set; }
+        public ZALDETIA.CommonLibrary.SharedDatabasesForTerminalServices SharedDatabasesForTerminalServices { get; set; }
         public bool UseSharedAppFolderForTerminalServices { get; set; }
         public bool EnableMarketingText { get; set; }
         public bool UseTokenFiltering { get; set; }
         public bool UseRaptorDB { get; set; }
         public bool CacheNFRCDataToFileSystem { get; set; }
         public bool Trace { get; set; }
+        public TraceLevels TraceLevel { get; set; }
+        public bool EnableDataAccessCache { get; set; }
+        /// <summary>The data access cache's time-to-live settings, as XML.</summary>
+        public string DataAccessCacheTimeToLiveSetting { get; set; }
+        public bool LogPKCacheLoadingErrors { get; set; }
         public bool TraceShowStack { get; set; }
         public bool TraceShowCaller { get; set; }
         public bool DisplayPKUpdateUnansweredErrors { get; set; }

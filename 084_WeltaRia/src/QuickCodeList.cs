@@ -1,11 +1,9 @@
-using System.Collections.Generic;
-
 namespace WeltaRia
 {
     /// <summary>
     /// The quick codes of the windowset standards.
     /// </summary>
-    public class QuickCodeList : List<QuickCode>
+    public class QuickCodeList : ParadigmPlusArrayList
     {
         public QuickCodeList() { }
         public QuickCodeList(int capacity) : base(capacity) { }

@@ -3,8 +3,6 @@ using System.Data;
 using System.Data.Common;
 using System.Text;
 using ZALDETIA.CommonLibrary;
-using WeltaRia.Configuration;
-using WeltaRia.Core;
 using WeltaRia.Log;
 using WeltaRia.WebCommon;
 

@@ -11,6 +11,7 @@ using System.Globalization;
 using System.IO;
 using System.Threading;
 using System.Xml;
+using FileSystemHelper = ZALDETIA.CommonLibrary.UI.FileSystemHelper;
 #endregion
 
 namespace ZALDETIA.LocalDataAccess
@@ -76,10 +77,9 @@ namespace ZALDETIA.LocalDataAccess
             UserID = string.Empty;
             IsNetworkAvailable = false;
             MachineName = string.Empty;
-            // The log file is placed beside the assembly holding clsDataAccess. The substring
-            // drops the file name, keeping the folder without a trailing backslash.
-            string location = typeof(clsDataAccess).Assembly.Location;
-            location = location.Substring(0, location.LastIndexOf("\\"));
+            // The log file is placed beside the assembly holding clsDataAccess: its folder, without a
+            // trailing separator.
+            string location = System.IO.Path.GetDirectoryName(typeof(clsDataAccess).Assembly.Location);
             // Reset first so a failed verification leaves no cache directory from an earlier call.
             m_oLog = new LogUtility(location, "QuoteCache.log", false, 14);
         }

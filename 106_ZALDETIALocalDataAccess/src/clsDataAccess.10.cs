@@ -11,30 +11,12 @@ using System.Xml;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.UnitConfigurationDataAccess;
-using ZALDETIA.IStockUnitDataAccess;
-using ZALDETIA.CommonLibrary.Cfg.BOM;
-using ZALDETIA.CommonLibrary.Cfg;
-using WeltaRia.WebCommon.Wrappers;
 using ZALDETIA.User;
 using System.Text.RegularExpressions;
-using ZALDETIA.HTSLookup;
-using ZALDETIA.NemsiIntegration;
 using WeltaRia.Common;
-using ZALDETIA.CommonLibrary.Cfg.BOM.Parsers;
-using ZALDETIA.CommonLibrary.Quote;
-using ZALDETIA.CommonLibrary.ClientSecurity;
-using ZALDETIA.OrderAcknowledgementIntegration;
-using ZALDETIA.CommonLibrary.InventoryImages;
-using WeltaRia.WebCommon.WebClasses;
-using ZALDETIA.LocalDataAccess.ERPIntegration;
-using ZALDETIA.LocalDataAccess.ICIntegration;
 using System.Data.SqlServerCe;
 using System.Data.SQLite;
 using Ionic.Zip;
-using WeltaRia.WebCommon.UnitClasses;
-using ZALDETIA.UnitConfigurationDataAccess.DataMapping;
-using ZALDETIA.CommonLibrary.Admin;
 
 namespace ZALDETIA.LocalDataAccess
 {

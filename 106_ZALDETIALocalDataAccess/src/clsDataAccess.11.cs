@@ -10,18 +10,12 @@ using System.Threading;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.HashTableManager;
-using ZALDETIA.DataAccess;
-using ZALDETIA.UnitConfigurationDataAccess;
 using ZALDETIA.StockUnitDataAccess;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.IStockUnitDataAccess;
-using ZALDETIA.Quotes;
 using ZALDETIA.ApplicationConfiguration;
 using WeltaRia.WebCommon;
-using WeltaRia.StockUnitDataAccess;
 using ZALDETIA.CommonLibrary.Security;
-using ZALDETIA.ResourceSchedulingClassLibrary;
+using ConfiguratorStruct = ZALDETIA.CommonLibrary.ConfiguratorStruct;
 
 namespace ZALDETIA.LocalDataAccess
 {

@@ -10,7 +10,6 @@ namespace ZALDETIA.LocalDataAccess
     using ZALDETIA.ApplicationConfiguration;
     using ZALDETIA.CommonLibrary;
     using ZALDETIA.CommonLibrary.Quotation;
-    using ZALDETIA.CommonLibrary.StockUnitDataAccess;
     using ZALDETIA.IDataAccess;
     using System.Xml;
     using System.Data.SqlServerCe;

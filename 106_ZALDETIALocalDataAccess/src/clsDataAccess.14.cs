@@ -4,9 +4,7 @@ using System.Data;
 using System.Data.Common;
 using System.Text;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.LogUtility;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 #if ENABLE_SQLCE
 using System.Data.SqlServerCe;
 #endif
@@ -806,7 +804,7 @@ namespace ZALDETIA.LocalDataAccess
             return arReturn;
         }
 
-        public ZALDETIA.CommonLibrary.Brands.PKBrandDependenciesList GetPKDependencies(int ConfiguratorType, int PKVersion, List<int> BrandsToCheck, Boolean RespectUserBrandAccess)
+        public ZALDETIA.AutoloaderLib.PKBrandDependenciesList GetPKDependencies(int ConfiguratorType, int PKVersion, List<int> BrandsToCheck, Boolean RespectUserBrandAccess)
         {
             using(DbConnection conn = this.GetDBConnection())
             {

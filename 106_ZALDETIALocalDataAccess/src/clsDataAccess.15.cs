@@ -13,11 +13,9 @@ using System.Xml;
 using SCU = ZALDETIA.StockUnitDataAccess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using ZALDETIA.ApplicationConfiguration;
 using System.Timers;
 using System.Globalization;
-using ZALDETIA.UnitConfigurationDataAccess;
 using System.Xml.Serialization;
 using System.Security.Cryptography.X509Certificates;
 
@@ -31,7 +29,7 @@ namespace ZALDETIA.LocalDataAccess
     {
         #region LDA Methods
 
-        private ZALDETIA.CommonLibrary.Brands.PKBrandDependenciesList GetPKDependencies(Int32 ConfiguratorType, Int32 PKVersion, List<int> BrandsToCheck, bool RespectUserBrandAccess, DbConnection Connection)
+        private ZALDETIA.AutoloaderLib.PKBrandDependenciesList GetPKDependencies(Int32 ConfiguratorType, Int32 PKVersion, List<int> BrandsToCheck, bool RespectUserBrandAccess, DbConnection Connection)
         {
             // The lock is taken only in vendor mode. Outside vendor mode this method relies on the
             // callers for any synchronisation.
@@ -45,14 +43,14 @@ namespace ZALDETIA.LocalDataAccess
                 // The cache lookup and store then use the same reduced flag, so such a user only
                 // ever hits one cache entry.
                 RespectUserBrandAccess &= !HasAccessToAllBrands;
-                ZALDETIA.CommonLibrary.Brands.PKBrandDependenciesList oResults = null;
+                ZALDETIA.AutoloaderLib.PKBrandDependenciesList oResults = null;
                 if (m_oDataAccessCache != null)
                 {
                     oResults = m_oDataAccessCache.GetPKDependencies(ConfiguratorType, PKVersion, RespectUserBrandAccess, this.VendorMode);
                 }
                 if (oResults == null)
                 {
-                    oResults = new ZALDETIA.CommonLibrary.Brands.PKBrandDependenciesList();
+                    oResults = new ZALDETIA.AutoloaderLib.PKBrandDependenciesList();
                     // One row per brand and dependency. Rows for the same dependency PK version
                     // are merged into one PKBrandDependencies entry, and duplicate brands are
                     // ignored.
@@ -66,10 +64,10 @@ namespace ZALDETIA.LocalDataAccess
                             // user-filtered for that flag value.
                             if (RespectUserBrandAccess && !this.HasAccessToBrand(BrandID, Connection)) continue;
                             Int32 DependencyPKVersion = Convert.ToInt32(RecordSet["PKDependency"]);
-                            ZALDETIA.CommonLibrary.Brands.PKBrandDependencies oDependencies = oResults.GetPKBrandDependencies(DependencyPKVersion);
+                            ZALDETIA.AutoloaderLib.PKBrandDependencies oDependencies = oResults.GetPKBrandDependencies(DependencyPKVersion);
                             if (oDependencies == null)
                             {
-                                oDependencies = new ZALDETIA.CommonLibrary.Brands.PKBrandDependencies(DependencyPKVersion);
+                                oDependencies = new ZALDETIA.AutoloaderLib.PKBrandDependencies(DependencyPKVersion);
                                 oResults.Add(oDependencies);
                             }
                             if (!oDependencies.Brands.Contains(BrandID))
@@ -87,7 +85,7 @@ namespace ZALDETIA.LocalDataAccess
                 }
                 // Work on a new list object, so removing whole entries below does not shrink the
                 // list kept in the data access cache.
-                oResults = new ZALDETIA.CommonLibrary.Brands.PKBrandDependenciesList(oResults);
+                oResults = new ZALDETIA.AutoloaderLib.PKBrandDependenciesList(oResults);
                 // Remove the brands that aren't within the requested list.
                 if (BrandsToCheck != null)
                 {
@@ -95,7 +93,7 @@ namespace ZALDETIA.LocalDataAccess
                     // Walking forwards would skip the element that slides into the removed slot.
                     for (int i = oResults.Count - 1; i >= 0; i--)
                     {
-                        ZALDETIA.CommonLibrary.Brands.PKBrandDependencies oDependency = oResults[i];
+                        ZALDETIA.AutoloaderLib.PKBrandDependencies oDependency = oResults[i];
                         for (int j = oDependency.Brands.Count - 1; j >= 0; j--)
                         {
                             // Brand 0 is never removed by the BrandsToCheck filter, whatever the
@@ -131,9 +129,9 @@ namespace ZALDETIA.LocalDataAccess
         /// <param name="ConfiguratorID">Configurator ID</param>
         /// <param name="PKVersion">starting PKVersion</param>
         /// <param name="NeedRecursion">True or false, does this need to recurse.</param>
-        public ZALDETIA.CommonLibrary.Brands.PKBrandDependenciesList GetUsedPKVersions(Guid ConfiguratorID, Int32 PKVersion, out Boolean NeedRecursion, List<int> BrandsToCheck, bool RespectUserBrandAccess)
+        public ZALDETIA.AutoloaderLib.PKBrandDependenciesList GetUsedPKVersions(Guid ConfiguratorID, Int32 PKVersion, out Boolean NeedRecursion, List<int> BrandsToCheck, bool RespectUserBrandAccess)
         {
-            ZALDETIA.CommonLibrary.Brands.PKBrandDependenciesList oResults = new ZALDETIA.CommonLibrary.Brands.PKBrandDependenciesList();
+            ZALDETIA.AutoloaderLib.PKBrandDependenciesList oResults = new ZALDETIA.AutoloaderLib.PKBrandDependenciesList();
             using (DbConnection Connection = this.GetDBConnection())
             {
                 ConfiguratorTypes ConfiguratorType = this.GetConfiguratorType(ConfiguratorID, true, Connection);
@@ -167,10 +165,10 @@ namespace ZALDETIA.LocalDataAccess
                             if (BrandID == 0 || BrandsToCheck == null || !BrandsToCheck.Contains(BrandID))
                             {
                                 if (RespectUserBrandAccess && !this.HasAccessToBrand(BrandID, Connection)) continue;
-                                ZALDETIA.CommonLibrary.Brands.PKBrandDependencies oPKBrandDependency = oResults.GetPKBrandDependencies(DependencyPKVersion);
+                                ZALDETIA.AutoloaderLib.PKBrandDependencies oPKBrandDependency = oResults.GetPKBrandDependencies(DependencyPKVersion);
                                 if (oPKBrandDependency == null)
                                 {
-                                    oPKBrandDependency = new ZALDETIA.CommonLibrary.Brands.PKBrandDependencies(DependencyPKVersion);
+                                    oPKBrandDependency = new ZALDETIA.AutoloaderLib.PKBrandDependencies(DependencyPKVersion);
                                     oResults.Add(oPKBrandDependency);
                                 }
                                 if (!oPKBrandDependency.Brands.Contains(oPKDLLInfoByVersion.BrandID))
@@ -190,7 +188,7 @@ namespace ZALDETIA.LocalDataAccess
             // The requested PK version is not reported as its own dependency. The break is
             // required because removing from the list inside a foreach and then continuing would
             // throw.
-            foreach (ZALDETIA.CommonLibrary.Brands.PKBrandDependencies oDependency in oResults)
+            foreach (ZALDETIA.AutoloaderLib.PKBrandDependencies oDependency in oResults)
             {
                 if (oDependency.PKVersion == PKVersion)
                 {
@@ -200,7 +198,7 @@ namespace ZALDETIA.LocalDataAccess
             }
             // Sorted ascending by PK version. For example, dependencies 12, 5 and 9 come back as
             // 5, 9, 12.
-            oResults.Sort(delegate(ZALDETIA.CommonLibrary.Brands.PKBrandDependencies x, ZALDETIA.CommonLibrary.Brands.PKBrandDependencies y) { return x.PKVersion.CompareTo(y.PKVersion); });
+            oResults.Sort(delegate(ZALDETIA.AutoloaderLib.PKBrandDependencies x, ZALDETIA.AutoloaderLib.PKBrandDependencies y) { return x.PKVersion.CompareTo(y.PKVersion); });
             return oResults;
         }
 

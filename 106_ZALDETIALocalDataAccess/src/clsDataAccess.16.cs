@@ -5,13 +5,11 @@ using System.Text;
 using System.Xml.Serialization;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.CommonLibrary.Helpers;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.User;
 using ZALDETIA.ApplicationConfiguration;
 using System.Data;
-using ZALDETIA.UnitConfigurationDataAccess;
 using WeltaRia.WebCommon;
 using WeltaRia.WebCommon.Encryption;
 using ZALDETIA.CommonLibrary.Security;
@@ -766,18 +764,23 @@ namespace ZALDETIA.LocalDataAccess
         private IDataAccess.QuoteLimitedInfoList GetQuoteLimitedInfoList(string FromWhereOrder, int MaxCount)
         {
             // FromWhereOrder is appended unchanged after the field list, so it must start with
-            // "from" and include any ordering. Providers other than SqlCe and SQL leave
-            // selectStatement null, which drops the SELECT keyword. SQL Server puts the TOP count
-            // in parentheses and SqlCe does not. For example, 5 becomes "Select Top (5)" on SQL
-            // Server and "Select Top 5" on SqlCe.
+            // "from" and include any ordering. SQL Server puts the TOP count in parentheses and
+            // SqlCe and Access do not; SQLite limits the rows after the ordering. For example, 5
+            // becomes "Select Top (5)" on SQL Server, "Select Top 5" on SqlCe and "... LIMIT 5" on SQLite.
             string selectStatement = null;
             switch (m_eCenterpointDBType)
             {
                 case DataProviderType.SqlCe:
+                case DataProviderType.OleDb:
                     selectStatement = MaxCount < 0 ? "Select" : "Select Top " + MaxCount.ToString();
                     break;
                 case DataProviderType.SQL:
                     selectStatement = MaxCount < 0 ? "Select" : "Select Top (" + MaxCount.ToString() + ")";
+                    break;
+                case DataProviderType.SQLite:
+                    selectStatement = "Select";
+                    if (MaxCount >= 0)
+                        FromWhereOrder += " LIMIT " + MaxCount.ToString();
                     break;
             }
 

@@ -8,23 +8,12 @@ using System.Collections.Generic;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.CommonLibrary.WebPreferences;
 using ZALDETIA.CommonLibrary.Brands;
 
-using ZALDETIA.Stock;
-using ZALDETIA.Scheduling;
-
-using ZALDETIA.CommonLibrary.Orders;
-
-using ZALDETIA.CommonLibrary.CaseManagement;
 
 
-using ZALDETIA.CommonLibrary.NAPSModel;
-using ZALDETIA.CommonLibrary.NAPSModel.Response;
-using ZALDETIA.IStockUnitDataAccess;
-using ZALDETIA.LocalDataAccess.Shared.Configuration;
-using ZALDETIA.CommonLibrary.DataExchange;
-using ZALDETIA.CommonLibrary.DataExchange.DataTypeMap;
+
+
 
 
 namespace ZALDETIA.LocalDataAccess

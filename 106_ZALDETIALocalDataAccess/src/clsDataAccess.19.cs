@@ -23,7 +23,7 @@ public partial class clsDataAccess : ZALDETIA.IDataAccess.IDataAccess
 		using DbDataReader dbDataReader = command.ExecuteReader();
 		if (dbDataReader.Read())
 		{
-			result = GetPayTermsFromDataReader(dbDataReader, bHasClientID: false, null);
+			result = GetPayTermsFromDataReader(dbDataReader, false, null);
 		}
 		return result;
 	}
@@ -318,10 +318,10 @@ public partial class clsDataAccess : ZALDETIA.IDataAccess.IDataAccess
 			result.OrderTypes = GetOrderTypes(dbConnection);
 			// Passes Guid.Empty as the branch filter together with bGetAll so all branches are
 			// returned.
-			result.ShippingBranches = GetShippingBranches(bGetAll: true, Guid.Empty, dbConnection);
+			result.ShippingBranches = GetShippingBranches(true, Guid.Empty, dbConnection);
 			result.ShippingMethods = GetShippingMethods(ClientShippingAddressID, !IsManufacturer, dbConnection);
 			result.ShippingZones = GetShippingZoneList(dbConnection);
-			result.QuoteHeaderExpandableFields = GetQuoteHeaderExpandableFields(IsManufacturer, bLeaveOutA2Sql: false, dbConnection);
+			result.QuoteHeaderExpandableFields = GetQuoteHeaderExpandableFields(IsManufacturer, false, dbConnection);
 			result.Promotions = GetActivePromotionsFromDatabaseForQuoteHeader(ClientID, discountDate, QuotePromotionID, dbConnection);
 			// Without a quote the rep and pay-term lists are empty but non-null, so callers can
 			// enumerate them without checks.

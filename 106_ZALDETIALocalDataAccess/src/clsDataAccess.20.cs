@@ -7,16 +7,12 @@ using System.IO;
 using System.Text;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.ClientOrders;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.User;
-using ZALDETIA.CommonLibrary.Warehouses;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.StockUnitDataAccess;
 using System.Windows.Forms;
-using FENMERO.UnitConfigurationDataAccess;
 using Ionic.Zip;
 
 
@@ -214,9 +210,9 @@ namespace ZALDETIA.LocalDataAccess
 
          if (File.Exists(unitConfigurationFilename) && loadUnitConfiguration)
          {
-            // The native bytes come back through the ref argument and are copied onto the line
+            // The native bytes come back through the out argument and are copied onto the line
             // item afterwards.
-            UnitConfigurationHelper.LoadUnitConfigurationFromFile(unitConfigurationFilename, favorite.LineItemMaster, DesiredUnitConfigurationFormat.NativeFormat, ref layoutOperation, ref unitConfigurationNative, true, ref containsLayoutMacro, m_oAppConfig.EnablePOFunctionality);
+            UnitConfigurationHelper.LoadUnitConfigurationFromFile(unitConfigurationFilename, favorite.LineItemMaster, DesiredUnitConfigurationFormat.NativeFormat, out layoutOperation, out unitConfigurationNative, true, out containsLayoutMacro, m_oAppConfig.EnablePOFunctionality);
             favorite.LineItemMaster.UnitConfigurationNative = unitConfigurationNative;
          }
       }

@@ -8,31 +8,13 @@ using System.Data.Common;
 using System.Windows.Forms;
 using System.Collections.Generic;
 
-using ZALDETIA.Language;
-using ZALDETIA.StockUnit;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.LogUtility;
-using ZALDETIA.CommonLibrary.ProductImages;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
-using ZALDETIA.CommonLibrary.RetailObjectModel;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.ApplicationConfiguration.AppConfigConsumer;
-using ZALDETIA.CommonLibrary.Specifics;
-using ZALDETIA.UnitConfiguration;
-using ZALDETIA.IDataAccess.UnitConfiguration;
 using System.Data.SqlServerCe;
 using System.Net.Mail;
-using ZALDETIA.CommonLibrary.CommonDataAccess;
-using ZALDETIA.StockUnit.ContactListUpdateObject;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.CommonLibrary.OnlinePayment;
-using ZALDETIA.StockUnit.TradeCode.ClientTradeCode;
-using ZALDETIA.ResourceScheduling;
-using ZALDETIA.LocalDataAccess.CommonDataAccess;
-using ZALDETIA.LocalDataAccess.WarrantyDataAccess;
-using ZALDETIA.LocalDataAccess.FabricDataAccess;
-using ZALDETIA.LocalDataAccess.UnitConfigurationDataAccess;
 using System.IO.Compression;
 
 namespace ZALDETIA.LocalDataAccess

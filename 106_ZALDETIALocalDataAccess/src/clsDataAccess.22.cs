@@ -6,20 +6,10 @@ using System.Data.SqlServerCe;
 using System.IO;
 using System.Linq;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Corporate;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Reports.PersonalSummary;
 using ZALDETIA.CommonLibrary.Security;
-using ZALDETIA.CommonLibrary.Stats;
-using ZALDETIA.CommonLibrary.Tracking;
-using ZALDETIA.CommonLibrary.User;
-using ZALDETIA.LocalDataAccess.Cache;
-using ZALDETIA.LocalDataAccess.Helpers;
-using ZALDETIA.StockUnitDataAccess.Implementations;
-using ZALDETIA.UnitConfigurationDataAccess.Implementations;
 using Ionic.Zip;
 
-using ZALDETIA.LocalDataAccess.Caching;
 
 namespace ZALDETIA.LocalDataAccess
 {

@@ -446,7 +446,7 @@ namespace ZALDETIA.LocalDataAccess {
                         // The quote is committed only if both the file save and the recent-quotes
                         // update succeed. The && skips the recent-quotes update when the file save
                         // fails.
-                        bReturn = SaveQuoteToFileSystem(oQD, true, false) && UpdateUserRecentQuotesTable(oQD.QuotationID, gUserID);
+                        bReturn = SaveQuoteToFileSystem(oQD, true, false) && UpdateUserRecentQuotesTable(oQD.QuotationID, gUserID, pplusConn, myTrans);
                     }
                     catch (Exception ex)
                     {

@@ -10,18 +10,11 @@ using System.Threading;
 using System.Xml;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Constants;
-using ZALDETIA.CommonLibrary.CustomException;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Quotation.APENetAccounting;
-using ZALDETIA.CommonLibrary.Quotation.Order;
-using ZALDETIA.CommonLibrary.Quotation.SearchClasses;
 using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.LogUtility;
-using ZALDETIA.ResourceScheduling;
 using Ionic.Zip;
 using Ionic.Zlib;
-using FENMERO.UnitConfigurationDataAccess;
 
 using ZALDETIA.ApplicationConfiguration;
 namespace ZALDETIA.LocalDataAccess
@@ -308,8 +301,8 @@ namespace ZALDETIA.LocalDataAccess
                 UnitConfigurationHelper.LoadUnitConfigurationFromFile
                 (
                     sUnitConfigPath + oLIM.LineItemMasterID.ToString(), oLIM,
-                    DesiredUnitConfigurationFormat.UseCash, ref sUnitConfigurationWarnings, ref aUnitConfigurationData, false,
-                    ref bLoadSavedLastContext, m_oAppConfig.EnablePOFunctionality
+                    DesiredUnitConfigurationFormat.UseCash, out sUnitConfigurationWarnings, out aUnitConfigurationData, false,
+                    out bLoadSavedLastContext, m_oAppConfig.EnablePOFunctionality
                 );
             }
 

@@ -7,15 +7,9 @@ using System.Text;
 using System.Threading;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Conduit.Logic;
-using ZALDETIA.CommonLibrary.Miscellaneous;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.Note;
-using ZALDETIA.CommonLibrary.Pricing;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.StockUnits;
-using ZALDETIA.CommonLibrary.Tables;
-using ZALDETIA.CommonLibrary.UploadPriceItems;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.StockUnitDataAccess;

@@ -4,7 +4,6 @@ using System.Data;
 using System.Data.Common;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.LocalDataAccess;
-using ZALDETIA.StockUnits;
 using System.Linq;
 
 namespace ZALDETIA.LocalDataAccess

@@ -10,6 +10,9 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.WebCommon;
+using PKBrandDependenciesList = ZALDETIA.AutoloaderLib.PKBrandDependenciesList;
+using PKBrandDependencies = ZALDETIA.AutoloaderLib.PKBrandDependencies;
+using static ZALDETIA.CommonLibrary.XmlUtilities;
 
 namespace ZALDETIA.LocalDataAccess
 {

@@ -2,7 +2,6 @@ using System;
 using System.Data;
 using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.IStockUnitDataAccess;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary.Scheduling;
 using System.Collections.Generic;

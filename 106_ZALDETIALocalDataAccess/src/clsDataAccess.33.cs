@@ -13,15 +13,9 @@ using Ionic.Zip;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.WebServicesCommon;
 using ZALDETIA.LocalDataAccess;
-using ZALDETIA.Users;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.ResourceScheduling;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.UnitConfigurationDataAccess;
-using ZALDETIA.LogUtility;
-using LogEntryType = ZALDETIA.CommonLibrary.LogEntryType;
 
 namespace ZALDETIA.LocalDataAccess
 {
@@ -59,7 +53,7 @@ namespace ZALDETIA.LocalDataAccess
 
 			strSQL = "SELECT * FROM WorkflowGroup WHERE 1=0";
 
-			cmdWF = ZALDETIA.IDataAccess.DBFactory.GetCommand( m_eCenterpointDBType , strSQL , Connection );
+			cmdWF = DBFactory.GetCommand( m_eCenterpointDBType , strSQL , Connection );
 			cmdWF.CommandType = CommandType.Text;
 
 			using( DbDataAdapter daWF = DBFactory.GetDataAdapter( m_eCenterpointDBType , cmdWF ) )
@@ -113,7 +107,7 @@ namespace ZALDETIA.LocalDataAccess
 
 			strSQL = "SELECT * FROM WorkflowGroupToWorkflowStatuses WHERE 1=0";
 
-			cmdWF = ZALDETIA.IDataAccess.DBFactory.GetCommand( m_eCenterpointDBType , strSQL , Connection );
+			cmdWF = DBFactory.GetCommand( m_eCenterpointDBType , strSQL , Connection );
 			cmdWF.CommandType = CommandType.Text;
 
 			using( DbDataAdapter daWF = DBFactory.GetDataAdapter( m_eCenterpointDBType , cmdWF ) )

@@ -10,8 +10,8 @@ using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.MessageOfTheDay;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.UnitConfigurationDataAccess;
 using ZALDETIA.StockUnitDataAccess;
+using static ZALDETIA.CommonLibrary.XmlUtilities;
 
 
 namespace ZALDETIA.LocalDataAccess

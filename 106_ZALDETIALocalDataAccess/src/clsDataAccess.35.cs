@@ -5,7 +5,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.Text;
 using System.Windows.Forms;
-using ZALDETIA.UnitConfigurationDataAccess;
 using System.Data.SqlServerCe;
 using System.Data.SQLite;
 using System.Data.Common;
@@ -14,12 +13,9 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary.MessageOfTheDay;
 using ZALDETIA.CommonLibrary.Security;
-using LogUtility;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.IStockUnitDataAccess;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.User;
-using ZALDETIA.CommonLibrary.PFG;
 
 namespace ZALDETIA.LocalDataAccess
 {

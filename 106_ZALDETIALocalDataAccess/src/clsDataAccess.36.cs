@@ -10,9 +10,6 @@ using System.Security.Cryptography;
 using System.Linq;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using SLWeb.SystemLogic;
-using ZALDETIA.LocalDataAccess.Order;
-using ZALDETIA.LocalDataAccess.User;
 
 namespace ZALDETIA.LocalDataAccess
 {

@@ -6,17 +6,11 @@ using System.Data;
 using System.Text.RegularExpressions;
 
 using ZALDETIA.IDataAccess;
-using ZALDETIA.RuleEngine;
-using ZALDETIA.ResourceScheduling;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.DataFlow;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.ApplicationConfiguration;
 using System.Windows.Forms;
 using WeltaRia.WebCommon;
-using ZALDETIA.UnitConfigurationDataAccess;
-using ZALDETIA.CommonLibrary.Configuration;
-using ZALDETIA.LogUtility;
 using System.Xml;
 using ZALDETIA.CommonLibrary.NameValue;
 

@@ -7,7 +7,6 @@ using System.Linq;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.LogUtility;
 
 
 namespace ZALDETIA.LocalDataAccess

@@ -12,15 +12,12 @@ using System.Globalization;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.StockUnitDataAccess;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.ResConfiguration;
 using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.User;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.Proposal;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.ApplicationLog;
 using ZALDETIA.CommonLibrary.DealerVendor;
-using Utilities;
+using NameValue = ZALDETIA.CommonLibrary.NameValue;
 
 namespace ZALDETIA.LocalDataAccess {
     public partial class clsDataAccess : ZALDETIA.IDataAccess.IDataAccess {
@@ -36,7 +33,7 @@ namespace ZALDETIA.LocalDataAccess {
 			} else {
 				sSQL = "delete from ClientsToReports";
 			}
-			ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sSQL, pplusConn).ExecuteNonQuery();
+			DBFactory.GetCommand(m_eCenterpointDBType, sSQL, pplusConn).ExecuteNonQuery();
 		}
         /// <summary>
         /// Returns the reports the current user may run, in Name order. Rows whose Security text
@@ -51,7 +48,7 @@ namespace ZALDETIA.LocalDataAccess {
                 ActiveReportList objList = new ActiveReportList();
                 ActiveReport objActiveReport;
                 using (DbConnection ReportConn = GetDBConnection())
-                using (System.Data.Common.DbConnection PPlusConn = ZALDETIA.CommonLibrary.DBFactory.GetConnection(m_eDataProvider, ReportConnectionString))
+                using (System.Data.Common.DbConnection PPlusConn = DBFactory.GetConnection(m_eDataProvider, ReportConnectionString))
                 using (System.Data.Common.DbCommand pplusSelectCommand = ReportConn.CreateCommand())
                 using (System.Data.Common.DbCommand pplusSelectCommand2 = PPlusConn.CreateCommand()) {
 
@@ -70,8 +67,8 @@ namespace ZALDETIA.LocalDataAccess {
                     using (System.Data.Common.DbDataReader clientsToReportsReader = pplusSelectCommand.ExecuteReader()) {
                         while (clientsToReportsReader.Read()) {
                             NameValue.GuidGuid entry = new NameValue.GuidGuid();
-                            entry.Guid1 = ZALDETIA.CommonLibrary.DBFactory.GetGUID(m_eDataProvider, clientsToReportsReader["ReportID"]);
-                            entry.Guid2 = ZALDETIA.CommonLibrary.DBFactory.GetGUID(m_eDataProvider, clientsToReportsReader["ClientID"]);
+                            entry.Guid1 = DBFactory.GetGUID(m_eDataProvider, clientsToReportsReader["ReportID"]);
+                            entry.Guid2 = DBFactory.GetGUID(m_eDataProvider, clientsToReportsReader["ClientID"]);
                             ClientIDsOnReports.Add(entry);
                             // ReportIDs is filled but is not read anywhere below.
                             ReportIDs.Add(entry.Guid1.ToString().Trim());
@@ -149,7 +146,7 @@ namespace ZALDETIA.LocalDataAccess {
             lock (m_oLockObject) {
                 ActiveReport objActiveReport = null;
 
-                using (System.Data.Common.DbConnection dbConnection = ZALDETIA.CommonLibrary.DBFactory.GetConnection(m_eDataProvider, ReportConnectionString)) {
+                using (System.Data.Common.DbConnection dbConnection = DBFactory.GetConnection(m_eDataProvider, ReportConnectionString)) {
                     using (System.Data.Common.DbCommand pplusSelectCommand = dbConnection.CreateCommand()) {
                         dbConnection.Open();
                         pplusSelectCommand.CommandText = "SELECT * FROM Reports R WHERE R.Name = '" + ZALDETIA.CommonLibrary.SQLHelper.MakeSQLStatementSafeQuotesAllowed(ReportName) + "'";
@@ -208,7 +205,7 @@ namespace ZALDETIA.LocalDataAccess {
 
                 strSQL = "Select VersionID from versions inner join configurators on configurators.configuratorid = versions.configuratorid where PKVersion = " + PKVersion.ToString() +
                     " and configurators.configuratortype = " + Convert.ToInt32(type).ToString();
-                System.Data.Common.DbCommand objCommand = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, strSQL, Conn);
+                System.Data.Common.DbCommand objCommand = DBFactory.GetCommand(m_eCenterpointDBType, strSQL, Conn);
                 objCommand.CommandType = System.Data.CommandType.Text;
                 System.Data.Common.DbDataReader objReader = objCommand.ExecuteReader();
                 if (objReader.Read()) {
@@ -231,7 +228,7 @@ namespace ZALDETIA.LocalDataAccess {
                 System.Data.Common.DbConnection Conn = GetDBConnection();
 
                 strSQL = "Select VersionID from versions where PKVersion = " + PKVersion.ToString();
-                System.Data.Common.DbCommand objCommand = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, strSQL, Conn);
+                System.Data.Common.DbCommand objCommand = DBFactory.GetCommand(m_eCenterpointDBType, strSQL, Conn);
                 objCommand.CommandType = System.Data.CommandType.Text;
                 System.Data.Common.DbDataReader objReader = objCommand.ExecuteReader();
                 if (objReader.Read()) {
@@ -262,8 +259,8 @@ namespace ZALDETIA.LocalDataAccess {
                     sqlText += " INNER JOIN Configurators AS B ON B.ConfiguratorID = A.ConfiguratorID";
                     sqlText += " WHERE VersionID = @VersionID";
 
-                    using (System.Data.Common.DbCommand objCommand = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn)) {
-                        objCommand.Parameters.Add(ZALDETIA.CommonLibrary.DBFactory.GetParameter(m_eCenterpointDBType, "@VersionID", VersionID));
+                    using (System.Data.Common.DbCommand objCommand = DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn)) {
+                        objCommand.Parameters.Add(DBFactory.GetParameter(m_eCenterpointDBType, "@VersionID", VersionID));
                         System.Data.Common.DbDataReader objReader = objCommand.ExecuteReader();
                         if (objReader.Read()) {
                             retVal = objReader.GetInt32(0);
@@ -293,7 +290,7 @@ namespace ZALDETIA.LocalDataAccess {
                 System.Data.Common.DbConnection Conn = GetDBConnection();
 
                 strSQL = "Select Version from versions where PKVersion = " + PKVersion.ToString();
-                System.Data.Common.DbCommand objCommand = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, strSQL, Conn);
+                System.Data.Common.DbCommand objCommand = DBFactory.GetCommand(m_eCenterpointDBType, strSQL, Conn);
                 objCommand.CommandType = System.Data.CommandType.Text;
                 System.Data.Common.DbDataReader objReader = objCommand.ExecuteReader();
                 while (objReader.Read()) {
@@ -316,9 +313,9 @@ namespace ZALDETIA.LocalDataAccess {
                 System.Data.Common.DbConnection dbConn = GetDBConnection();
                 try {
                     strSQL = "UPDATE Users SET LastServerLogin = @LastServerLogin WHERE UserID = @UserID";
-                    using (System.Data.Common.DbCommand objCommand = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, strSQL, dbConn)) {
-                        objCommand.Parameters.Add(ZALDETIA.CommonLibrary.DBFactory.GetParameter(m_eCenterpointDBType, "@LastServerLogin", LoginTime));
-                        objCommand.Parameters.Add(ZALDETIA.CommonLibrary.DBFactory.GetParameter(m_eCenterpointDBType, "@UserID", UserID));
+                    using (System.Data.Common.DbCommand objCommand = DBFactory.GetCommand(m_eCenterpointDBType, strSQL, dbConn)) {
+                        objCommand.Parameters.Add(DBFactory.GetParameter(m_eCenterpointDBType, "@LastServerLogin", LoginTime));
+                        objCommand.Parameters.Add(DBFactory.GetParameter(m_eCenterpointDBType, "@UserID", UserID));
                         objCommand.ExecuteNonQuery();
                     }
                     CloseDBConnection(dbConn);
@@ -338,7 +335,7 @@ namespace ZALDETIA.LocalDataAccess {
                 using (System.Data.Common.DbConnection dbConn = GetDBConnection()) {
                     // WhereClause is inserted as raw SQL, so callers must build it already quoted.
                     strSQL = "select LastServerLogin from users where " + WhereClause;
-                    using (System.Data.Common.DbDataReader myReader = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, strSQL, dbConn).ExecuteReader()) {
+                    using (System.Data.Common.DbDataReader myReader = DBFactory.GetCommand(m_eCenterpointDBType, strSQL, dbConn).ExecuteReader()) {
                         if (myReader.Read()) {
                             object lastServerLoginObj;
                             lastServerLoginObj = myReader["LastServerLogin"];
@@ -391,7 +388,7 @@ namespace ZALDETIA.LocalDataAccess {
                 System.Data.Common.DbConnection objConn = GetDBConnection();
 
                 sqlText = "SELECT PartialDataOnly FROM Quotes WHERE PartialDataOnly > 0 AND QuoteID = " + ZALDETIA.CommonLibrary.SQLHelper.GetGuidSyntax(m_eCenterpointDBType, QuoteID);
-                System.Data.Common.DbCommand objCommand = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sqlText, objConn);
+                System.Data.Common.DbCommand objCommand = DBFactory.GetCommand(m_eCenterpointDBType, sqlText, objConn);
                 System.Data.Common.DbDataReader dbReader = objCommand.ExecuteReader();
                 if (dbReader.Read())
                     retVal = true;
@@ -449,7 +446,7 @@ namespace ZALDETIA.LocalDataAccess {
                 System.Data.Common.DbConnection Conn = GetDBConnection();
 
                 sqlText = "select QueuedForBackGroundProcess, QueuedForBackGroundProcessUser, Dirty from quotes where quoteid = " + ZALDETIA.CommonLibrary.SQLHelper.GetGuidSyntax(m_eCenterpointDBType, QuoteID);
-                System.Data.Common.DbCommand objCommand = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
+                System.Data.Common.DbCommand objCommand = DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
 
                 System.Data.Common.DbDataReader objReader = objCommand.ExecuteReader();
                 if (objReader.Read()) {
@@ -485,13 +482,13 @@ namespace ZALDETIA.LocalDataAccess {
                 System.Data.Common.DbConnection Conn = GetDBConnection();
 
                 sqlText = "select QuoteID, QueuedForBackGroundProcess, QueuedForBackGroundProcessUser from quotes where quoteid = " + ZALDETIA.CommonLibrary.SQLHelper.GetGuidSyntax(m_eCenterpointDBType, QuoteID);
-                System.Data.Common.DbCommand objCommand = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
+                System.Data.Common.DbCommand objCommand = DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
                 objCommand.CommandType = CommandType.Text;
-                System.Data.Common.DbDataAdapter objAdapter = ZALDETIA.CommonLibrary.DBFactory.GetDataAdapter(m_eCenterpointDBType, objCommand);
+                System.Data.Common.DbDataAdapter objAdapter = DBFactory.GetDataAdapter(m_eCenterpointDBType, objCommand);
                 try {
                     // BuildCommand is expected to generate the update command from this select;
                     // the QuoteID key column is selected so that the row can be located.
-                    ZALDETIA.CommonLibrary.DBFactory.BuildCommand(m_eCenterpointDBType, objAdapter);
+                    DBFactory.BuildCommand(m_eCenterpointDBType, objAdapter);
                     System.Data.DataSet objDataSet = new System.Data.DataSet();
                     objAdapter.Fill(objDataSet, "quotes");
 
@@ -531,7 +528,7 @@ namespace ZALDETIA.LocalDataAccess {
                 System.Data.Common.DbConnection Conn = GetDBConnection();
 
                 sqlText = "select Dirty from quotes where quoteid = " + ZALDETIA.CommonLibrary.SQLHelper.GetGuidSyntax(m_eCenterpointDBType, QuoteID);
-                System.Data.Common.DbCommand objCommand = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
+                System.Data.Common.DbCommand objCommand = DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
 
 
                 System.Data.Common.DbDataReader objReader = objCommand.ExecuteReader();
@@ -561,11 +558,11 @@ namespace ZALDETIA.LocalDataAccess {
                 System.Data.Common.DbConnection Conn = GetDBConnection();
 
                 sqlText = "select QuoteID, Dirty, uploadtrycount from quotes where quoteid = " + ZALDETIA.CommonLibrary.SQLHelper.GetGuidSyntax(m_eCenterpointDBType, QuoteID);
-                System.Data.Common.DbCommand objCommand = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
+                System.Data.Common.DbCommand objCommand = DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
                 objCommand.CommandType = CommandType.Text;
-                System.Data.Common.DbDataAdapter objAdapter = ZALDETIA.CommonLibrary.DBFactory.GetDataAdapter(m_eCenterpointDBType, objCommand);
+                System.Data.Common.DbDataAdapter objAdapter = DBFactory.GetDataAdapter(m_eCenterpointDBType, objCommand);
                 try {
-                    ZALDETIA.CommonLibrary.DBFactory.BuildCommand(m_eCenterpointDBType, objAdapter);
+                    DBFactory.BuildCommand(m_eCenterpointDBType, objAdapter);
                     System.Data.DataSet objDataSet = new System.Data.DataSet();
                     objAdapter.Fill(objDataSet, "quotes");
 
@@ -610,7 +607,7 @@ namespace ZALDETIA.LocalDataAccess {
 
             System.Data.Common.DbCommand objCommand;
 
-            objCommand = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
+            objCommand = DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
             objCommand.CommandType = System.Data.CommandType.Text;
 
 
@@ -647,7 +644,7 @@ namespace ZALDETIA.LocalDataAccess {
                 //	The server time stamp is kept encrypted in the MachineID table
                 //	and only moves forward.
                 sqlText = "Select LastTimeStamp from MachineID";
-                System.Data.Common.DbCommand objCommand = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
+                System.Data.Common.DbCommand objCommand = DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
                 objCommand.CommandType = System.Data.CommandType.Text;
                 System.Data.Common.DbDataReader objReader = objCommand.ExecuteReader();
                 if (objReader.Read()) {
@@ -678,9 +675,9 @@ namespace ZALDETIA.LocalDataAccess {
                         // There is no WHERE clause, so every MachineID row receives the same
                         // timestamp.
                         sqlText = "UPDATE MachineID SET LastTimeStamp = @TimeStamp";
-                        System.Data.Common.DbCommand updateCommand = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
+                        System.Data.Common.DbCommand updateCommand = DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
 
-                        updateCommand.Parameters.Add(ZALDETIA.CommonLibrary.DBFactory.GetParameter(m_eCenterpointDBType, "@TimeStamp", sTimeStamp));
+                        updateCommand.Parameters.Add(DBFactory.GetParameter(m_eCenterpointDBType, "@TimeStamp", sTimeStamp));
 
                         updateCommand.ExecuteNonQuery();
                     }
@@ -696,7 +693,7 @@ namespace ZALDETIA.LocalDataAccess {
                 Guid _MachineID = Guid.Empty;
 
                 using (System.Data.Common.DbConnection dbConnection = GetDBConnection()) {
-                    using (System.Data.Common.DbCommand objCommand = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType)) {
+                    using (System.Data.Common.DbCommand objCommand = DBFactory.GetCommand(m_eCenterpointDBType)) {
                         objCommand.Connection = dbConnection;
                         System.Data.Common.DbDataReader objReader = null;
 
@@ -832,7 +829,7 @@ namespace ZALDETIA.LocalDataAccess {
                     // The update affects every MachineID row, and it sets HasMachineCheckFile so
                     // GetMID will later require the matching check file.
                     sqlText = "UPDATE MachineID SET HasMachineCheckFile = 1, MID = " + ZALDETIA.CommonLibrary.SQLHelper.GetGuidSyntax(m_eCenterpointDBType, newMID);
-                    System.Data.Common.DbCommand commandDelete = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
+                    System.Data.Common.DbCommand commandDelete = DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
                     commandDelete.CommandType = System.Data.CommandType.Text;
 
                     commandDelete.ExecuteNonQuery();
@@ -869,16 +866,16 @@ namespace ZALDETIA.LocalDataAccess {
 
                 //	Check if we already have a record
                 sqlText = "Select * from DealerVendorsToUsers where UserID = " + ZALDETIA.CommonLibrary.SQLHelper.GetGuidSyntax(m_eCenterpointDBType, gUserID) + " and DealerVendorID = " + dealerVendor.ID.ToString();
-                System.Data.Common.DbCommand objCommand = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
+                System.Data.Common.DbCommand objCommand = DBFactory.GetCommand(m_eCenterpointDBType, sqlText, Conn);
                 objCommand.CommandType = CommandType.Text;
                 bool updated = false;
 
                 {
-                    System.Data.Common.DbDataAdapter objAdapter = ZALDETIA.CommonLibrary.DBFactory.GetDataAdapter(m_eCenterpointDBType, objCommand);
+                    System.Data.Common.DbDataAdapter objAdapter = DBFactory.GetDataAdapter(m_eCenterpointDBType, objCommand);
 
                     try {
                         System.Data.DataSet objDataSet = new System.Data.DataSet();
-                        ZALDETIA.CommonLibrary.DBFactory.BuildCommand(m_eCenterpointDBType, objAdapter);
+                        DBFactory.BuildCommand(m_eCenterpointDBType, objAdapter);
 
                         // AddWithKey loads the primary key, so the generated update can find the
                         // existing row and the new row gets the proper column schema.
@@ -928,7 +925,7 @@ namespace ZALDETIA.LocalDataAccess {
                 System.Data.Common.DbConnection Conn = GetDBConnection();
 
                 strSQL = "Select name from dealervendors where id = " + VendorID.ToString();
-                System.Data.Common.DbCommand objCommand = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, strSQL, Conn);
+                System.Data.Common.DbCommand objCommand = DBFactory.GetCommand(m_eCenterpointDBType, strSQL, Conn);
                 objCommand.CommandType = System.Data.CommandType.Text;
                 System.Data.Common.DbDataReader objReader = objCommand.ExecuteReader();
                 if (objReader.Read()) {

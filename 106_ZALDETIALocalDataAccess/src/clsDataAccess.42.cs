@@ -11,7 +11,6 @@ using System.Security.Cryptography;
 using ResourceSchedulingClassLibrary;
 using System.Linq;
 
-using ZALDETIA.DataAccess;
 
 namespace ZALDETIA.LocalDataAccess
 {

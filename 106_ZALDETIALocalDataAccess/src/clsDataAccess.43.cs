@@ -11,8 +11,6 @@ using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.WebCommon;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.IStockUnitDataAccess;
-using ZALDETIA.IDataAccess.EntityModels;
 
 namespace ZALDETIA.LocalDataAccess
 {

@@ -1,4 +1,3 @@
-using ZALDETIA.CommonLibrary.Client.Attributes;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -11,24 +10,10 @@ using System.Xml.Serialization;
 using System.Windows.Forms;
 
 using ZALDETIA.IDataAccess;
-using ZALDETIA.Library.Utility;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.AttributeTranslation;
-using ZALDETIA.CommonLibrary.Client;
-using ZALDETIA.CommonLibrary.Job;
 using ZALDETIA.CommonLibrary.MessageOfTheDay;
-using ZALDETIA.CommonLibrary.Option;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Security.User;
-using ZALDETIA.CommonLibrary.Service;
-using ZALDETIA.CommonLibrary.UserConfiguration;
-using ZALDETIA.CommonLibrary.WorkOrder;
-using ZALDETIA.CommonLibrary.Clients;
-using ZALDETIA.CommonLibrary.Translation;
-using ZALDETIA.UnitConfigurationDataAccess;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.ResourceSchedulingClassLibrary.DataObjects;
-using ZALDETIA.LocalDataAccess.UserConfiguration;
 using System.Diagnostics;
 
 namespace ZALDETIA.LocalDataAccess

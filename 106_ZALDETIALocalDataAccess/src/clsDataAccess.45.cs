@@ -12,28 +12,22 @@ using System.Text;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.LogUtility;
 using WeltaRia.WebCommon;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.ApplicationConfiguration.Enums;
 using ZALDETIA.StockUnitDataAccess;
 using System.Data.SQLite;
-using UnitConfigurationDataAccess;
-using ZALDETIA.UnitConfigurationDataAccess;
 using System.Xml.Serialization;
-using ZALDETIA.ResourceSchedulingClassLibrary;
-using ZALDETIA.ResourceSchedulingClassLibrary.Alerts;
 using System.Data.SqlServerCe;
-using PPlusLocal.LocalDataAccess;
 
 using System.Windows.Forms; 
+using ConfiguratorStruct = ZALDETIA.CommonLibrary.ConfiguratorStruct;
 
 namespace ZALDETIA.LocalDataAccess
 {
     /// <summary>
     /// Summary description for clsDataAccess.
     /// </summary>
-    public partial class clsDataAccess : IDataAccess
+    public partial class clsDataAccess : IDataAccess.IDataAccess
     {
         #region PRIVATE METHODS
        

@@ -9,6 +9,8 @@ using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
 using WeltaRia.WebCommon;
+using ConfiguratorStruct = ZALDETIA.CommonLibrary.ConfiguratorStruct;
+using PKBrandDependenciesList = ZALDETIA.AutoloaderLib.PKBrandDependenciesList;
 
 namespace ZALDETIA.LocalDataAccess
 {

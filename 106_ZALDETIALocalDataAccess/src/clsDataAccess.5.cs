@@ -9,39 +9,17 @@ using ZALDETIA.IDataAccess;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.User;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.CommonLibrary.UnitConfig.XTM;
 using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.CommInventory;
-using ZALDETIA.CommonLibrary.CommFinance;
-using ZALDETIA.CommonLibrary.CommBillTo;
-using ZALDETIA.CommonLibrary.Pricing;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.UnitConfigurationDataAccess;
-using ZALDETIA.CommonLibrary.Payment;
-using ZALDETIA.CommonLibrary.Lookups;
-using ZALDETIA.CommonLibrary.Quote;
-using ZALDETIA.CommonLibrary.Costing;
-using ZALDETIA.CommonLibrary.CommonControls;
-using ZALDETIA.CommonLibrary.Tax;
-using ZALDETIA.CommonLibrary.BundledOptions;
-using ZALDETIA.LogUtility;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 
 using System.Data.Common;
 using System.IO;
-using ZALDETIA.CommonLibrary.Products;
-using ZALDETIA.CommonLibrary.Accessories;
-using ZALDETIA.ApplicationConfiguration.LocalSetup;
 using Ionic.Zip;
-using ZALDETIA.CommonLibrary.ProductPreferenceSet;
 using WeltaRia.WebCommon;
 using ZALDETIA.CommonLibrary.DealerVendor;
-using ZALDETIA.CommonLibrary.RegulatoryConfigurations;
-using ZALDETIA.CommonLibrary.PropertyValue;
-using ZALDETIA.ResourceSchedulingClassLibrary.ResourceScheduling;
 
 #pragma warning disable CA1416
 
@@ -358,7 +336,7 @@ namespace ZALDETIA.LocalDataAccess
                             PKVendor pKVendor = new PKVendor();
                             pKVendor.ID = rdr.GetInt32(0);
                             pKVendor.BackendName = rdr.GetString(1);
-                            pKVendor.VendorStatus = (byte)VendorInformationStatus.Active;
+                            pKVendor.VendorStatus = (byte)PKVendorStatus.Active;
                             object oUsesClientDatabase = rdr[2];
                             // RemoteDatabaseName is set to a marker string only when
                             // UsesClientDatabase is true, and stays null otherwise. The

@@ -10,11 +10,7 @@ using System.Data.SqlClient;
 using System.Data.SqlServerCe;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.User;
-using ZALDETIA.UnitConfiguration;
-using ZALDETIA.ResourceScheduling;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.LogUtility;
-using ZALDETIA.StockUnit;
 
 namespace ZALDETIA.LocalDataAccess
 {

@@ -9,7 +9,6 @@ using System.Data;
 using System.Globalization;
 using System.Data.SqlClient;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.LogUtility;
 using System.Security.Cryptography.X509Certificates;
 using ZALDETIA.ApplicationConfiguration;
 

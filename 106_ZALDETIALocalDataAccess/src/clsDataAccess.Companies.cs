@@ -34,7 +34,7 @@ namespace ZALDETIA.LocalDataAccess
         // statement works on both SQL Server and SQL Server Compact.
         SQLGetCompany = "select * from TwoStepCompany where companyid = " + ZALDETIA.CommonLibrary.SQLHelper.GetGuidSyntax(m_eCenterpointDBType, CompanyID);
 
-        DbCommand cmd = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, SQLGetCompany, connection);
+        DbCommand cmd = DBFactory.GetCommand(m_eCenterpointDBType, SQLGetCompany, connection);
         cmd.CommandType = System.Data.CommandType.Text;
 
         dr = cmd.ExecuteReader();
@@ -188,11 +188,11 @@ namespace ZALDETIA.LocalDataAccess
                                 "WHERE CD.TwoStepCompanyID = " + ZALDETIA.CommonLibrary.SQLHelper.GetGuidSyntax(m_eCenterpointDBType, twoStepCompanyID) +
                                 " ORDER BY D.DiscountName";
 
-          using (DbCommand cmd = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sqlStatement, connection))
+          using (DbCommand cmd = DBFactory.GetCommand(m_eCenterpointDBType, sqlStatement, connection))
           {
             // The GUID is already formatted into the SQL text, so this parameter is not referenced
             // by the statement.
-            cmd.Parameters.Add(ZALDETIA.CommonLibrary.DBFactory.GetParameter(m_eCenterpointDBType, "@TwoStepCompanyID", twoStepCompanyID));
+            cmd.Parameters.Add(DBFactory.GetParameter(m_eCenterpointDBType, "@TwoStepCompanyID", twoStepCompanyID));
 
             using (DbDataReader dr = cmd.ExecuteReader())
             {
@@ -255,7 +255,7 @@ namespace ZALDETIA.LocalDataAccess
             // caller.
             SQLGetCompay = "SELECT * FROM TwoStepCompany WHERE ClientID = " + ZALDETIA.CommonLibrary.SQLHelper.GetGuidSyntax(m_eCenterpointDBType, ClientID) + " ORDER BY CompanyName";
 
-            DbCommand cmd = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, SQLGetCompay, connection);
+            DbCommand cmd = DBFactory.GetCommand(m_eCenterpointDBType, SQLGetCompay, connection);
             cmd.CommandType = System.Data.CommandType.Text;
 
             dr = cmd.ExecuteReader();
@@ -434,7 +434,7 @@ namespace ZALDETIA.LocalDataAccess
         {
           string sqlStatement = "SELECT MarkupPriceType FROM TwoStepCompany WHERE CompanyID = " +
             ZALDETIA.CommonLibrary.SQLHelper.GetGuidSyntax(m_eCenterpointDBType, companyID);
-          using (cmd = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sqlStatement, connection))
+          using (cmd = DBFactory.GetCommand(m_eCenterpointDBType, sqlStatement, connection))
           {
             object result = cmd.ExecuteScalar();
             // ExecuteScalar returns null when there are no rows and DBNull when the column is
@@ -471,7 +471,7 @@ namespace ZALDETIA.LocalDataAccess
           connection = GetDBConnection();
           string sqlStatement = "SELECT MarkupType FROM TwoStepCompany WHERE CompanyID = " +
             ZALDETIA.CommonLibrary.SQLHelper.GetGuidSyntax(m_eCenterpointDBType, companyID);
-          cmd = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sqlStatement, connection);
+          cmd = DBFactory.GetCommand(m_eCenterpointDBType, sqlStatement, connection);
 
           // Have to manually do this instead of using 
           // Convert.ToInt32, because the output might be Null or a DBNull

@@ -8,7 +8,6 @@ using System.Text;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.CommonLibrary.ConfigUtilities;
 using ZALDETIA.CommonLibrary.Quotation;
 
 using System.Linq;

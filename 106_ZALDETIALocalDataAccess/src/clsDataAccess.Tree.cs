@@ -4,8 +4,6 @@ using WeltaRia.WebCommon;
 using System.Data.SqlServerCe;
 using System.Data;
 
-using WeltaRia.ApplicationConfiguration;
-using WeltaRia.CommonLibrary;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
@@ -89,7 +87,7 @@ namespace ZALDETIA.LocalDataAccess
       // so the last existing ancestor is treated as the root.
       sqlParentCommand = "Select ParentQuoteID from quotestoquotes inner join quotes on quotes.quoteid = quotestoquotes.parentquoteid where childquoteid = " + ZALDETIA.CommonLibrary.SQLHelper.GetGuidSyntax(m_eCenterpointDBType, QuoteID);
 
-      DbCommand cmd = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sqlParentCommand, pplusConn);
+      DbCommand cmd = DBFactory.GetCommand(m_eCenterpointDBType, sqlParentCommand, pplusConn);
       cmd.CommandType = CommandType.Text;
       dr = cmd.ExecuteReader();
 
@@ -210,7 +208,7 @@ namespace ZALDETIA.LocalDataAccess
 
       DbConnection connection = GetDBConnection();
 
-      DbCommand cmd = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType, sqlStatement + fullJoinClause + whereClause, connection);
+      DbCommand cmd = DBFactory.GetCommand(m_eCenterpointDBType, sqlStatement + fullJoinClause + whereClause, connection);
 
       DbDataReader dr = cmd.ExecuteReader();
 
@@ -389,7 +387,7 @@ namespace ZALDETIA.LocalDataAccess
 
       DbConnection connection = GetDBConnection();
 
-      DbCommand cmd = ZALDETIA.CommonLibrary.DBFactory.GetCommand(m_eCenterpointDBType,
+      DbCommand cmd = DBFactory.GetCommand(m_eCenterpointDBType,
                                           selectClause + initialSelectStatement + fullJoinClause +
                                           recentQuoteJoinClause + whereClause + recentQuoteWhereClause,
                                           connection);

@@ -17,6 +17,7 @@ using ZALDETIA.User;
 
 using ZALDETIA.CommonLibrary.TerminalServer;
 using WeltaRia.WebCommon.Encryption;
+using LocalDatabaseHelper = ZALDETIA.AutoloaderLib.LocalDatabaseHelper;
 #endregion
 
 namespace ZALDETIA.LocalDataAccess
@@ -726,11 +727,13 @@ namespace ZALDETIA.LocalDataAccess
 
         private void VerifyDataBase(string sDataBasePath)
         {
-            // A missing file throws FileNotFoundException. A read-only file throws
-            // FileLoadException.
+            // A missing SQLite file is created from the shipped schema; any other missing file throws
+            // FileNotFoundException. A read-only file throws FileLoadException.
             if (!File.Exists(sDataBasePath))
             {
-                throw new FileNotFoundException("Database " + sDataBasePath + " is missing");
+                if (DBFactory.GetDataProviderType(sDataBasePath) != DataProviderType.SQLite)
+                    throw new FileNotFoundException("Database " + sDataBasePath + " is missing");
+                CreateDataBase(sDataBasePath);
             }
 
             if ((File.GetAttributes(sDataBasePath) & FileAttributes.ReadOnly) != 0)

@@ -9,7 +9,6 @@ using System.Text;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.LogUtility;
 using WeltaRia.WebCommon;
 
 namespace ZALDETIA.LocalDataAccess

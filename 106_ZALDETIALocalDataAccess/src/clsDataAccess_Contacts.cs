@@ -12,19 +12,14 @@ using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Properties;
 using ZALDETIA.CommonLibrary.Security;
-using ZALDETIA.DataAccess;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.ResourceScheduling;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.UnitConfigurationDataAccess;
 using ZALDETIA.User;
-using ZALDETIA.WebServicesCommon;
 using Ionic.Zip;
-using LogUtility;
 
 namespace ZALDETIA.LocalDataAccess
 {
-	public partial class clsDataAccess : IDataAccess
+	public partial class clsDataAccess : IDataAccess.IDataAccess
 	{
 		/// <summary>
 		/// Overwrites the job-site columns and ExtraDataField6 of one existing contact. An empty

@@ -4,13 +4,11 @@ using System.Collections.Generic;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.WebServicesCommon;
 using ZALDETIA.CommonLibrary.NameValue;
 using System.Data.Common;
 using System.Threading;
 using System.Data.SqlServerCe;
 using System.Text;
-using ZALDETIA.LocalDataAccess.configService;
 using System.Windows.Forms;
 using System.Data.SQLite;
 

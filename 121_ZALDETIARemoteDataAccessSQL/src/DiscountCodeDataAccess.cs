@@ -225,7 +225,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 var json = JsonConvert.SerializeObject(apiMessage, new JsonSerializerSettings { Formatting = Formatting.Indented });
                 // Keyed by the code's ID, so later messages for the same code can be matched to
                 // it.
-                ApiMessageQueueDataAccess.SendUpdateMessage(conn, CommonLibrary.SeparationMode.ApiMessageKeyType.DiscountCode, discountCode.ID.ToString(), "fenmero/v1/discountcode", json, "POST");
+                ApiMessageQueueDataAccess.SendUpdateMessage(conn, CommonLibrary.SeparationMode.ApiMessageKeyType.DiscountCodeID, discountCode.ID.ToString(), "fenmero/v1/discountcode", json, "POST");
             }
         }
 
@@ -242,7 +242,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
             if (syncDiscountsAndChargesDataToERP)
             {
-                ApiMessageQueueDataAccess.SendDeleteMessage(conn, CommonLibrary.SeparationMode.ApiMessageKeyType.DiscountCode, ID.ToString(), "fenmero/v1/discountcode/" + ID.ToString());
+                ApiMessageQueueDataAccess.SendDeleteMessage(conn, CommonLibrary.SeparationMode.ApiMessageKeyType.DiscountCodeID, ID.ToString(), "fenmero/v1/discountcode/" + ID.ToString());
             }
         }
 

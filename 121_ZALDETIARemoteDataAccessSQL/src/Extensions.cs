@@ -1,6 +1,6 @@
 using System;
 using ZALDETIA.ApplicationConfiguration;
-using FENMERO.UnitConfigurationDataAccess.Configuration;
+using BlobConfiguration = FENMERO.UnitConfigurationDataAccess.Configuration.BlobConfiguration;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

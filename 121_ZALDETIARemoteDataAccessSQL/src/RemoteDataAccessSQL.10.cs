@@ -4,14 +4,11 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Windows.Forms;
 
-using ZALDETIA.LogUtility;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.SeparationMode;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.ResourceSchedulingDataAccess;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.IStockUnitDataAccess;
 
 using FENMERO.ParadigmSqlRetry.SqlServer;
 

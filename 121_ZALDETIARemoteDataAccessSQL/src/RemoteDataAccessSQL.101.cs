@@ -6,9 +6,7 @@ using System.Linq;
 using System.Text;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.LogUtility;
 using ZALDETIA.UpdatePKBusinessLogic;
-using ZALDETIA.CommonLibrary.ErrorHandling;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
 

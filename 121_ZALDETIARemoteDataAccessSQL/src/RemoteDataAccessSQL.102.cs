@@ -5,12 +5,9 @@ using System.Data;
 using System.Data.SqlClient;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 using ZALDETIA.ApplicationConfiguration;
-using ConfigurationDataAccess = ZALDETIA.UnitConfigurationDataAccess.RemoteDataAccessSQL.RemoteDataAccessSQL;
 using ZALDETIA.CommonLibrary;
 using System.Windows.Forms;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.Calendar;
-using ZALDETIA.Logging;
 using MindFusion.Common;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Text;
 using System.Data;
 using System.Data.SqlClient;
-using FENMERO.LogUtility;
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
 using System.Net.Http;
@@ -20,13 +19,11 @@ using System.Globalization;
 
 using CommonLibrary = ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.AlertMonitor;
 using IDALib = ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.Preferences;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.MINARCMapper;
 using System.Web;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -7,27 +7,17 @@ using System.Text.RegularExpressions;
 using System.Windows.Forms;
 
 using ZALDETIA.IDataAccess;
-using ZALDETIA.Logging;
-using ZALDETIA.ResourceSchedulingDataAccess;
 using ZALDETIA.StockUnitDataAccess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.History;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using Zaldetia.Authorization;
-using ZALDETIA.Settings;
-using ZALDETIA.UnitConfigurationDataAccess;
 using Calendar.Domain.DTO;
-using ZALDETIA.ApplicationBusinessLogic.UpdatePk;
 using System.Text;
-using ZALDETIA.BaseCampLibrary;
 using ZALDETIA.CommonLibrary.ABTesting;
-using ZALDETIA.CommonLibrary.Comparison;
-using ZALDETIA.CommonLibrary.Json;
 using MindFusion.Common;
 using WeltaRia.WebCommon;
 using static System.FormattableString;
-using ZALDETIA.CommonLibrary.AdminstrationTool.Base;
 
 
 #region rmcc.begin

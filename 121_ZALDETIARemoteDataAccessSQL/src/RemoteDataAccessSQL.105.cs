@@ -6,14 +6,11 @@ using System.Data.SqlClient;
 
 using ZALDETIA.CommonLibrary;
 using WeltaRia.WebCommon;
-using ZALDETIA.UnitConfigurationDataAccess;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.LogUtility;
 using ZALDETIA.User;
 using System.Runtime.Caching;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.Calculations;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using System.Linq;

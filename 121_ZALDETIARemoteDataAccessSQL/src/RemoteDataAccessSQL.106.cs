@@ -9,7 +9,6 @@ using System.Threading.Tasks;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.DealerIntegration.Framework;
 using ZALDETIA.IDataAccess;
 using WeltaRia.WebCommon.Encryption;
 using LogUtility;

@@ -7,10 +7,8 @@ using ZALDETIA.IDataAccess;
 using System.Data.SqlClient ;
 using System.Collections.Generic;
 using System.Data ;
-using ZALDETIA.LogUtility ;
 using System.Linq;
 using WELLERIA = WeltaRia.WebCommon;
-using BaseIDataAcces = ZALDETIA.IDataAccess.BaseRemoteDataAccessSQL;
 using System.Data.OleDb;
 using System.Runtime.Caching;
 

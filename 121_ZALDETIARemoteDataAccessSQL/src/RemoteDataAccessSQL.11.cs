@@ -10,19 +10,11 @@ using WeltaRia.WebCommon;
 using WeltaRiaWebServicesCommon;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Support;
-using ZALDETIA.CommonLibrary.Support.DocumentConversion;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.StockUnitDataAccess.DataObjects;
 using ZALDETIA.CommonLibrary.Scheduling;
 using FENMERO.ParadigmSqlRetry;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 using HistoryService;
-using ZALDETIA.BaseCampIntegrationLibrary.BaseCamp;
-using ZALDETIA.BaseCampIntegrationLibrary;
-using ZALDETIA.UpdatePKBusinessLogic.Storage;
-using ZALDETIA.UnitConfigurationDataAccess;
-using ZALDETIA.ResourceSchedulingDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -9,12 +9,9 @@ using System.Security.Cryptography;
 using System.Threading.Tasks;
 using Newtonsoft.Json.Linq;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.SQLBlock;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.StockUnitDataAccess;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.ResourceSchedulingClassLibrary.AppSchedulingUtility;
-using ZALDETIA.ResourceSchedulingDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -7,7 +7,6 @@ using System.Data;
 using System.Runtime.Caching;
 using System.Runtime.CompilerServices;
 using System.Threading.Tasks;
-using ZALDETIA.CommonLibrary.Permissions;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -9,9 +9,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.IDataAccess;
 using WeltaRia.WebCommon;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using ZALDETIA.CommonLibrary.IntegrationMapping;
-using ZALDETIA.CommonLibrary.UserConfiguration;
-using ZALDETIA.CommonLibrary.CredentialManagement;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

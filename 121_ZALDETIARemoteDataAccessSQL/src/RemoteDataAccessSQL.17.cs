@@ -1,31 +1,11 @@
 #region Using directives
 
-using ZALDETIA.CommonLibrary.Bundling;
 using ZALDETIA.CommonLibrary.Constants;
-using ZALDETIA.CommonLibrary.FloorPlan.Fenmero.ZALDETIA.FloorPlan.Shared;
-using ZALDETIA.CommonLibrary.Interfaces;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.StaticData;
-using ZALDETIA.CommonLibrary.Utility;
-using ZALDETIA.ConfigurationUnit;
-using ZALDETIA.CSLegacyApplicationConfiguration;
 using ZALDETIA.History;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.IStockUnitDataAccess;
 using WeltaRia;
-using ZALDETIA.SecurityManagement.Network;
-using ZALDETIA.SharedLibrary.Utilities;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.WebServices.Common.CloudServices;
-using ZALDETIA.WebServices.Common.CloudServices.Calendar;
-using ZALDETIA.WebServices.Common.CloudServices.ClosingScheduleManagement;
-using ZALDETIA.WebServices.Common.CloudServices.CommissionBatch;
-using ZALDETIA.WebServices.Common.CloudServices.CommissionData;
-using ZALDETIA.WebServices.Common.CloudServices.NotificationManagement;
-using ZALDETIA.FENMERO;
-using ZALDETIA.FENMERO.Interfaces;
-using ZALDETIA.FENMERO.ParadigmSQLRetry;
-using ZALDETIA.FENMERO.ParadigmSqlRetry.SqlServer;
 using LogUtility;
 using Microsoft.SqlServer.Server;
 using System;
@@ -35,9 +15,7 @@ using System.Globalization;
 using System.Linq;
 using System.Text;
 using System.Windows.Forms;
-using static ZALDETIA.CommonLibrary.Constants.CommonLibResourceSchedulingConstants;
 using static ZALDETIA.CommonLibrary.Constants.GeneralConstants;
-using static ZALDETIA.LegacyApplicationConfiguration.LegacyAppConfig;
 
 #endregion
 

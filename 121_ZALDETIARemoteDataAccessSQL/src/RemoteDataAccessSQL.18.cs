@@ -8,24 +8,12 @@ using System.Security.Cryptography.X509Certificates;
 using Newtonsoft.Json;
 
 using ZALDETIA.IDataAccess;
-using ZALDETIA.DataServices;
-using ZALDETIA.HistoryService;
-using ZALDETIA.RemoteDataAccessSQL.HttpClients;
-using ZALDETIA.RemoteDataAccessUtilities;
-using ZALDETIA.HttpWebServiceUtility;
-using ZALDETIA.WebServices.Calendar;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.HTTP;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Exceptions;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.UserManagement;
-using ZALDETIA.CommonLibrary.Reports;
-using ZALDETIA.CommonLibrary.Sequencing;
 
-using ZALDETIA.ResourceSchedulingClassLibrary;
 
 using System.Data;
 using System.Data.SqlClient;
@@ -36,27 +24,11 @@ using System.Windows.Forms;
 using System.Xml.XPath;
 using System.Xml.Xsl;
 
-using ZALDETIA.Contracts;
-using ZALDETIA.Language;
-using ZALDETIA.DataLayer;
-using ZALDETIA.DataTransferObject.Lazy;
-using ZALDETIA.DataTransferObject.Lazy.Configurator;
-using ZALDETIA.DataTransferObject.Lazy.Configurator.KeyFeatures;
-using ZALDETIA.DataTransferObject.Lazy.ConfiguratorAdmin;
-using ZALDETIA.DataTransferObject.Lazy.Risk;
 using WeltaRia;
 using ZALDETIA.UpdatePKBusinessLogic;
-using ZALDETIA.ParadigmSnR.Remote;
 
-using ZALDETIA.ResourceSchedulingDataAccess;
-using ZALDETIA.WebServices.BaseCampOrderIntegration;
-using ZALDETIA.BaseCampIntegrationLibrary;
-using ZALDETIA.BaseCampIntegrationLibrary.Builders;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.StockUnitDataAccess.SQL;
-using ZALDETIA.WebServices;
 using System.Data.SqlTypes;
-using ZALDETIA.RemoteDataAccessSQL.Delegates;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
 #region QUOTING
@@ -118,18 +90,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
 				return (strUserTerritory == strClientTerritory);
             });
-		}
-
-		/// <summary>
-		/// QuoteIdentifier wraps the name in brackets and doubles any closing bracket inside it.
-		/// For example, "Territory" becomes "[Territory]".
-		/// </summary>
-		private static string QuoteColumnName(string columnName)
-		{
-			using (var builder = new SqlCommandBuilder())
-			{
-				return builder.QuoteIdentifier(columnName);
-			}
 		}
 
 		//--------------------------------------------------------------------

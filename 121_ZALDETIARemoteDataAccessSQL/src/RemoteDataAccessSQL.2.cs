@@ -15,12 +15,9 @@ using ZALDETIA.IDataAccess;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.UpdatePKBusinessLogic;
 using WeltaRia.WebCommon;
-using WeltaRia.DealerWeb.Common;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.SeparationMode;
 using LogUtility;
-using WeltaRia.HistoryService;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using Newtonsoft.Json;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -9,38 +9,12 @@ using System.Threading;
 using System.Web;
 using System.Linq;
 
-using ZALDETIA.WebServicesCommon;
-using ZALDETIA.Services;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.ApplicationConfiguration.ARTWS_Config;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CalendarLibrary;
-using ZALDETIA.CommonLibrary.Reporting;
-using ZALDETIA.CommonLibrary.Logistics;
-using ZALDETIA.CommonLibrary.Reporting.Basic;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.CommonLibrary.Pricing;
-using ZALDETIA.CommonLibrary.PricingMgmt;
-using ZALDETIA.CommonLibrary.UserManagement.AuditTrail;
-using ZALDETIA.CommonLibrary.Survey;
-using ZALDETIA.CommonLibrary.WebHitBillingMgrLib;
-using ZALDETIA.CommonLibrary.Affiliates;
-using ZALDETIA.CommonLibrary.ArtJobProject;
-using ZALDETIA.UnitConfigurationDataAccess;
-using ZALDETIA.ResourceSchedulingDataAccess;
-using ZALDETIA.ResourceSchedulingDataAccess.RSScheduling;
-using ZALDETIA.ResourceSchedulingDataAccess.SchedulerStateManager;
-using ZALDETIA.ResourceSchedulingDataAccess.RSResource;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.CommonLibrary.AccountRequests;
-using ZALDETIA.CommonLibrary.Quote;
-using ZALDETIA.IStockUnitDataAccess;
 using Newtonsoft.Json;
 using System.Net.Http;
-using ZALDETIA.CommonLibrary.Utility.Extensions;
-using ZALDETIA.CommonLibrary.Orders;
-using DelimitedStringConstants = ZALDETIA.ApplicationConfiguration.ARTWS_Config.DelimitedStringConstants;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
 #endregion using

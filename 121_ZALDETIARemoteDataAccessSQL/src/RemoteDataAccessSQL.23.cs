@@ -7,29 +7,10 @@ using System.Text;
 using System.Windows.Forms;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
-using ZALDETIA.ACLS;
-using ZALDETIA.MachineLogic;
-using ZALDETIA.ProductionData;
-using ZALDETIA.ProductionEngine;
-using ZALDETIA.Security;
-using ZALDETIA.Inventory;
-using ZALDETIA.WEBCommon;
 using DorroTo;
-using ZALDETIA.WebServices.NEOS;
-using ZALDETIA.Infrastructure;
-using ZALDETIA.Timeline;
-using ZALDETIA.WIP;
-using ZALDETIA.InspectionCharacteristics;
 using WeltaRia.WebCommon;
-using ZALDETIA.BaseCamp.Integration;
-using ZALDETIA.MES_WIP.WcfServices;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.MESLIBRARY;
-using ZALDETIA.NEWINVENTORYWIP;
-using ZALDETIA.Tablet.Library;
-using System.Web.Services;
 using System.Web;
-using ZALDETIA.MiscUtilities;
 
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
@@ -37,14 +18,8 @@ using MindFusion.Common.Database;
 using System.Xml.Linq;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.WIP.WCFContracts;
 using WeltaRia;
-using System.Web.Http;
-using WeltaRia.WebCommon.ProductionOrder;
-using ZALDETIA.Utilities.LogUtility;
-using ZALDETIA.ApplicationConfigurationDataAccess;
 
-using ZALDETIA.UnitConfigurationDataAccess;
 using ZALDETIA.IDataAccess;
 
 

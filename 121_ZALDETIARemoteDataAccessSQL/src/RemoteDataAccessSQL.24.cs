@@ -12,11 +12,9 @@ using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.User;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.ResourceScheduling;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.Scheduling;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using static FENMERO.ParadigmSqlRetry.SqlServer.SqlCallSettings;
 
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -3,26 +3,15 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Text;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.ApplicationConfiguration;
-using ZALDETIA.CommonLibrary.Logging;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.StockUnitDataAccess;
-using ZALDETIA.CommonLibrary.Unit;
-using ZALDETIA.DataLayer;
 using WeltaRia.WebCommon;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 using FENMERO.ParadigmSqlRetry;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {
-    public class RemoteDataAccessSQL : ZALDETIA.IDataAccess.ARemoteDataAccessSQL
+    public partial class RemoteDataAccessSQL : ZALDETIA.IDataAccess.ARemoteDataAccessSQL
     {
-        public override System.Guid UserID
-        {
-            get; set;
-        }
-        private const int CommandTimeOut = 90;
-        private SqlServerRetry m_oRetry;
 
         /// <summary>
         /// Only quotes that have a quote number are listed. They are sorted in memory by the

@@ -4,11 +4,8 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Runtime.Caching;
 using ZALDETIA.CommonLibrary;
-using WeltaRia.ClassLibrary.ViewModels;
 using WeltaRia.WebCommon;
 using ZALDETIA.User;
-using ZALDETIA.UnitConfigurationDataAccess;
-using FENMERO.Logging;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 using Microsoft.Win32;
 

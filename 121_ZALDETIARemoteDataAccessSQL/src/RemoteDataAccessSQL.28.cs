@@ -10,11 +10,8 @@ using WeltaRia;
 using System.Web;
 using System.Text;
 using System.Text.RegularExpressions;
-using ZALDETIA.Unidial.Legacy.WebServicesCommon;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.ResourceSchedulingClassLibrary;
-using Scheduling = ZALDETIA.ResourceSchedulingClassLibrary.Scheduling;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -10,7 +10,6 @@ using System.Windows.Forms;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.ResourceSchedulingDataAccess;
 using System.Net.Http;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -12,23 +12,15 @@ using System.Runtime.Caching;
 using System.Text;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.BaseCampIntegration;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.Data;
-using ZALDETIA.Facility.UnitConfiguration;
 using ZALDETIA.History;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.IStockUnitData;
-using ZALDETIA.LogUtility;
-using ZALDETIA.StockUnit;
-using ZALDETIA.UnitConfiguration.DataAccess;
 using Calendar;
 using Common;
 using LogUtility;
 using StockUnitDataAccessAdapter;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using Range = ZALDETIA.CommonLibrary.Range;
 
 #endregion
 

@@ -14,24 +14,11 @@ using Newtonsoft.Json.Linq;
 
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Admin;
-using ZALDETIA.CommonLibrary.Stock;
-using ZALDETIA.CommonLibrary.Pricing;
-using ZALDETIA.CommonLibrary.Workflow;
-using ZALDETIA.CommonLibrary.Shipping;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.CommonLibrary.POP;
-using ZALDETIA.CommonLibrary.User;
-using ZALDETIA.CommonLibrary.Cache;
-using ZALDETIA.CommonLibrary.ParsedPrice;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.LogUtility;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.IStockUnitDataAccess;
-using ZALDETIA.ResourceSchedulingDataAccess;
 using ZALDETIA.CommonLibrary.AdvancedSearch;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
 using ZALDETIA.User;

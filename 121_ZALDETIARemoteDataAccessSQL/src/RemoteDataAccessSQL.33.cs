@@ -6,19 +6,10 @@ using System.Data; // SqlDbType, CommandType
 using System.Data.SqlClient;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Admin;
-using ZALDETIA.CommonLibrary.BaseCamp;
-using ZALDETIA.CommonLibrary.CommonClasses;
-using ZALDETIA.CommonLibrary.ExcelCatalogTransformer;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.Order;
-using ZALDETIA.CommonLibrary.Product;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Schedule;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.UnitConfigurationDataAccess;
 
-using ZALDETIA.dal.Back_End.View.Unit;
 
 #endregion Using
 

@@ -6,9 +6,6 @@ using System.Linq;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.UserMessaging;
-using WeltaRia.DataAccess.RemoteDataAccessSQL;
-using ZALDETIA.WebServicesCommon;
 using LogUtility;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 

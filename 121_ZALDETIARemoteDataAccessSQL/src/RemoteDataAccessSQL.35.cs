@@ -10,35 +10,18 @@ using System.Globalization;
 using System.Threading;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Discounts;
-using ZALDETIA.CommonLibrary.General;
-using ZALDETIA.CommonLibrary.Installation;
-using ZALDETIA.CommonLibrary.Internationalization;
-using ZALDETIA.CommonLibrary.ItemsLists;
-using ZALDETIA.CommonLibrary.LineItem;
-using ZALDETIA.CommonLibrary.Materials;
-using ZALDETIA.CommonLibrary.PlanningAllowance;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.RecordLocking;
-using ZALDETIA.CommonLibrary.Standards;
-using ZALDETIA.CommonLibrary.UserRoles;
 using ZALDETIA.History;
 
-using ZALDETIA.ResourceSchedulingDataAccess;
 
 using IxUoW.v1.Contract.StockUnit;
 using IxUoW.v1.Client.StockUnit;
 
 using FENMERO.UnitConfigurationDataAccess;
-using FENMERO.ParadigmSqlRetry.NET4.SqlServer;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
 using WeltaRia.WebCommon;
-using WeltaRia.WebCommon.Metadata;
-using Calendar = WeltaRia.WebCommon.Calendar;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using UPKData.UpdatePKBusinessLogic;
-using FENMERO.UnitBaseCampIntegrationLibrary.Utilities;
 using MindFusion.Common;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -8,26 +8,14 @@ using System.Reflection;
 using System.Text;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Calendar;
-using ZALDETIA.CommonLibrary.Discount;
-using ZALDETIA.CommonLibrary.Orders;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Quotation.DetailedInfoClasses;
-using ZALDETIA.CommonLibrary.Quotation.ModelPriceCollector;
-using ZALDETIA.CommonLibrary.TaxAndFee;
-using ZALDETIA.CommonLibrary.UPC;
-using ZALDETIA.CommonLibrary.UPC.DTOs;
-using ZALDETIA.InspireTimeClock;
-using ZALDETIA.LogUtility;
 using ZALDETIA.History;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.RemoteDataAccessSQL.RemoteDataAccessSQLResources;
-using ZALDETIA.Planner.DTOs;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 using System.Runtime.InteropServices;
 using System.Security.Cryptography.X509Certificates;
 using ZALDETIA.User;
-using ZALDETIA.ResourceSchedulingDataAccess;
 using StockUnitDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -16,31 +16,13 @@ using System.Linq;
 using System.Text;
 
 
-using ZALDETIA.ParadigmSqlRetry;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.UnitConfigurationDataAccess;
-using ZALDETIA.ResourceSchedulingDataAccess;
-using ZALDETIA.Calendar;
 using UpdatePK = ZALDETIA.UpdatePKBusinessLogic;
 using ZALDETIA.ApplicationConfiguration;
-using static ZALDETIA.CommonLibrary.Staging.StagingPackageXML;
 using Newtonsoft.Json;
-using ZALDETIA.CommonLibrary.ClassificationEngine;
-using ZALDETIA.CommonLibrary.UnitProduct;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.User.ImportExport;
-using ZALDETIA.CommonLibrary.MyProducts;
-using ZALDETIA.CommonLibrary.StagingPackageXML;
-using ZALDETIA.CommonLibrary.JobInformation;
-using ZALDETIA.CommonLibrary.Order;
 using LogUtility;
-using ZALDETIA.CommonLibrary.Data;
-using ZALDETIA.CommonLibrary.UserPosting;
-using ZALDETIA.CommonLibrary.PhotoMeasurement;
-using ZALDETIA.CommonLibrary.Unit;
-using ZALDETIA.CommonLibrary.Job;
-using ZALDETIA.CommonLibrary.Graphics;
 
 
 namespace ZALDETIA.RemoteDataAccessSQL

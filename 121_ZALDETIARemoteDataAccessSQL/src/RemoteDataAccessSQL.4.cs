@@ -6,17 +6,9 @@ using System.Data.SqlClient;
 using System.Text;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.DynamicQuoteProperties;
-using ZALDETIA.CommonLibrary.ResourceScheduling;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.LogUtility;
-using ZALDETIA.WebServicesCommon.Utilities;
-using ZALDETIA.CommonLibrary.InputFormProperties;
-using ZALDETIA.CommonLibrary.Report;
-using ZALDETIA.CommonLibrary.Vendors.Types;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.UserAuthorization;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 using System.Web.UI;
 

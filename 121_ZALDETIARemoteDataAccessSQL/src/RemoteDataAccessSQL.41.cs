@@ -10,32 +10,15 @@ using System.Data.SqlTypes;
 using ZALDETIA;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.UserManagement;
-using ZALDETIA.ApplicationConfig;
-using ZALDETIA.WebServicesCommon;
-using ZALDETIA.Logging;
-using ZALDETIA.Updates;
 using ZALDETIA.IDataAccess;
 using WeltaRia;
-using ZALDETIA.RDASQLInternal;
-using ZALDETIA.CommonLibrary.ResourceAssignment;
-using ZALDETIA.CommonLibrary.UnitConfigurator.GWhizConfiguration;
-using ZALDETIA.UnitConfigurator.V6;
-using ZALDETIA.DataAccessV3;
-using ZALDETIA.StockUnitOrder;
-using ZALDETIA.StockUnitOrder.V2;
 
-using ZALDETIA.CommonLibrary.GWhiz;
-using ZALDETIA.CommonLibrary.GWhiz.Enums;
 
 using System.Net.Http;
 using Newtonsoft.Json;
 using System.Text;
-using ZALDETIA.ResourceScheduling.DataAccess;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 using System.IO.Compression;
-using ZALDETIA.CommonLibrary.ResourceScheduling;
-using ZALDETIA.StockUnit;
 #endregion //"Utility imports"
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -8,12 +8,9 @@ using System.Timers;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 using ZALDETIA.History;
-using ZALDETIA.UnitConfigurationDataAccess;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.LogUtility;
 using ZALDETIA.CommonLibrary.DealerVendor;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -17,14 +17,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
 	/// whole body inside m_oRetry.ExecuteWithRetry, so everything is rebuilt from scratch if the
 	/// delegate is run again.
 	/// </summary>
-	public class RemoteDataAccessSQL : ARemoteDataAccessSQL
+	public partial class RemoteDataAccessSQL : ARemoteDataAccessSQL
 	{
-		/// <summary>
-		/// Timeout in seconds applied to every command in this class.
-		/// </summary>
-		private const int CommandTimeOut = 90;
-
-		private SqlServerRetry m_oRetry;
 
 		public override QuoteWFInfoList GetQuoteWFInfosForUser(Guid userID, Boolean manufacturer, int iStartIndex, int iPageLength, QuoteWFInfoSortOptions eOption)
 		{

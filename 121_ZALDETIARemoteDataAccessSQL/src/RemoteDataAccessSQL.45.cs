@@ -6,26 +6,11 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Xml.Serialization;
 
-using ZALDETIA.DataLayer;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.Facility;
-using ZALDETIA.WorkflowLibrary;
-using ZALDETIA.QualityControl;
 using ZALDETIA.RemoteDataAccess;
-using ZALDETIA.ResourceScheduling;
-using ZALDETIA.RemoteDataAccess.ResourceScheduling;
-using ZALDETIA.StockUnit;
-using ZALDETIA.StockUnit.RDA;
-using ZALDETIA.UnitConfiguration.DataAccess;
-using ZALDETIA.DataTranslationLibrary;
-using ZALDETIA.Data.CustomFieldDTO;
-using ZALDETIA.Data.Model.CustomFieldDTO;
-using ZALDETIA.Data.Translate;
-using ZALDETIA.ResourceSchedulingCommon;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
-using ZALDETIA.PartsLibrary;
 
 #endregion
 

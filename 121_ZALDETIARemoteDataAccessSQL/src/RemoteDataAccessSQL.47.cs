@@ -9,8 +9,6 @@ using System.Globalization;
 using MindFusion.Common;
 using ZALDETIA.CommonLibrary.Quotation;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using ZALDETIA.IDataAccess.Model;
-using ZALDETIA.IDataAccess.Model.Resource;
 using Newtonsoft.Json;
 
 

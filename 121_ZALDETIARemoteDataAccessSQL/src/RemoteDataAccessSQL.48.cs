@@ -11,30 +11,13 @@ using System.Security.Cryptography;
 using System.Text;
 
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using Microsoft.ApplicationBlocks.Data;
 using Newtonsoft.Json;
 
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.ApplicationConfiguration.Enums;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Calendar;
-using ZALDETIA.CommonLibrary.Extensions;
-using ZALDETIA.CommonLibrary.Freight;
-using ZALDETIA.CommonLibrary.ModelWizard;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.ResourceScheduling;
-using ZALDETIA.CommonLibrary.UnitConfiguration;
-using ZALDETIA.DiagnosticLogging;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.Integration.BaseCampIntegration.Client.Models;
-using ZALDETIA.Integration.BaseCampIntegration.Library;
-using ZALDETIA.LogUtility;
-using ZALDETIA.LogUtility.Enums;
-using ZALDETIA.RemoteDataAccessSQL.SortUtility;
-using ZALDETIA.RemoteDataAccessSQL.Utilities.GanttUtilities;
-using ZALDETIA.ResourceSchedulingDataAccess;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.UnitConfigurationDataAccess;
 
 
 

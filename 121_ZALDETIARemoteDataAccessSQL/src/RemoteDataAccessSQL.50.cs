@@ -9,31 +9,20 @@ using System.Xml.Serialization;
 using System.Windows.Forms;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.BaseCampIntegration;
-using Microsoft.Practices.EnterpriseLibrary.Caching;
-using Microsoft.Practices.EnterpriseLibrary.Configuration;
-using Microsoft.Practices.EnterpriseLibrary.Data;
 using ResourceScheduling;
-using ZALDETIA.CommonLibrary.Calc;
 using System.Transactions;
 using WeltaRia;
-using WeltaRia.SSODataAccess.DataAccess;
-using WeltaRia.BLL;
 using System.Net.Http;
 using System.Net.Http.Headers;
 using System.Linq;
 using Newtonsoft.Json;
 using MindFusion.Common;
-using WeltaRia.BLL.Helpers;
-using WeltaRia.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary.Quotation;
-using static WeltaRia.ContentDeliveryNetworkFacade;
 using System.Text.Json.Serialization;
 using System.Text.Json;
 
 using ZALDETIA.CommonLibrary.NameValue;
 using CommonLibrary.Error_Handling.Base_Classes;
-using static WeltaRia.ISAP.DataAccess.Models.Sql.SqlStoredProcedures;
 using MindFusion.Common;
 
 // <summary>

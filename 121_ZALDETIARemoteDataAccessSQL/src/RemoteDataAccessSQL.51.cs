@@ -7,15 +7,9 @@ using System.Windows.Forms;
 using System.Security.Cryptography;
 using System.Text;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.ABC;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.BaseCampContracts;
-using ZALDETIA.CommonLibrary.ExtendedProperty;
-using ZALDETIA.CommonLibrary.Price;
-using ZALDETIA.CommonLibrary.Document;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.IStockUnitDataAccess;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
 

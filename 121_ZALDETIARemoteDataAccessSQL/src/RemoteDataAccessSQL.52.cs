@@ -12,11 +12,8 @@ using ZALDETIA.History;
 using System.Collections.Generic;
 using ZALDETIA.CommonLibrary.Quotation;
 using System.Linq;
-using ZALDETIA.CommonLibrary.EngineeringReview;
 using ZALDETIA.CommonLibrary.Preferences;
 using System.Text;
-using ZALDETIA.CommonLibrary.Statistics;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using UnitConfigurationDataAccess;
 using System.Runtime.Caching;
 

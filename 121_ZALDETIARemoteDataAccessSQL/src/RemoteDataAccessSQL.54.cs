@@ -10,26 +10,12 @@ using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.CommonLibrary.TouchQuote;
-using ZALDETIA.CommonLibrary.Web;
 using WeltaRia;
 using System.Linq;
-using ZALDETIA.CommonLibrary.Shipping;
-using ZALDETIA.WebServicesCommon;
 using HistoryService;
-using ZALDETIA.RemoteDataAccessSQL.DBHelpers;
-using ZALDETIA.CommonLibrary.DesignCenterCommon;
 using ResourceSchedulingClassLibrary;
 using UnitConfigurationDataAccess;
-using ZALDETIA.CommonLibrary.Unit;
-using ZALDETIA.CommonLibrary.Activities;
-using ZALDETIA.WebServicesCommon.ImportExport;
-using ZALDETIA.RemoteDataAccessSQL.Caching;
-using static ZALDETIA.CommonLibrary.Document;
-using ZALDETIA.UnitConfigurationService;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.CommonLibrary.DTOs;
-using Calendar = ZALDETIA.CommonLibrary.CalendarProjection.Calendar;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -9,20 +9,13 @@ using System.Text;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.AdvancedSearch;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.RemoteDataAccessSQL.QuoteLoaders;
 using Convert = System.Convert;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.DataAccess.Storage;
-using ZALDETIA.Services;
 using System.Linq.Expressions;
 using System.Runtime.CompilerServices;
 using System.Xml.Serialization;
-using ZALDETIA.CommonLibrary.QuoteCompare;
 using StockUnitRules;
-using ZALDETIA.CommonLibrary.CostSheet;
-using ZALDETIA.LogUtility;
-using ZALDETIA.BusinessLogic.Companies;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -20,38 +20,24 @@ using Newtonsoft.Json.Linq;
 using ZALDETIA;
 using ZALDETIA.CommonLibrary;
 using MindFusion;
-using ZALDETIA.CommonLibrary.DataTypeExtensions;
 
-using ZALDETIA.CommonLibrary.ABCProphet; 
 
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.StockUnit.StockUnitDataAccess;
-using ZALDETIA.ITradeAllianceCommon;
-using ZALDETIA.ResourceScheduling.ResourceScheduleDataAccess;
-using ZALDETIA.ResourceScheduling.ClassLib;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using ZALDETIA.WebServicesCommon;
 using BaseCampIntegrationLibrary.Classes;
 
 using WeltaRia.WebCommon;
-using ZALDETIA.UnitConfiguration.DataAccess;
 
 using UpdatePK.BusinessLogic;
 
 using MessageOfTheDay = ZALDETIA.CommonLibrary.MessageOfTheDay;
 
-using ZALDETIA.CommonLibrary.Global; 
 using ZALDETIA.History;
 
-using ZALDETIA.CommonLibrary.ABCProphet.MachSpecific; 
 
-using ZALDETIA.CommonLibrary.Calendar;
 
-using ZALDETIA.RemoteDataAccessSQL.Models;
-using ZALDETIA.RemoteDataAccessSQL.DAO;
-using ZALDETIA.RemoteDataAccessSQL.FactoryPattern;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -9,7 +9,6 @@ using System.Windows.Forms;
 using System.Xml.Serialization;
 using System.Web;
 using System.Web.Caching;
-using System.DirectoryServices.AccountManagement;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.IDataAccess;
 using DevExpress.Web.ASPxTreeView;

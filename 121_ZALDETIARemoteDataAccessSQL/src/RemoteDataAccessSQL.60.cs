@@ -13,18 +13,12 @@ using System.Web;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Clients;
-using ZALDETIA.CommonLibrary.Distribution;
-using ZALDETIA.CommonLibrary.JobManagement;
 using ZALDETIA.CommonLibrary.MessageOfTheDay;
-using ZALDETIA.CommonLibrary.Orders;
-using ZALDETIA.CommonLibrary.Places;
 using Microsoft.SqlServer.Server;
 using Microsoft.Win32;
 using MindFusion.Common;
 using FENMERO.ParadigmSqlRetry;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using ResourceID = ZALDETIA.ApplicationConfiguration.ResourceID;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

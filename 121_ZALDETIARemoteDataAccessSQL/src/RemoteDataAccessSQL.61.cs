@@ -5,9 +5,6 @@ using System.Data.SqlClient;
 using System.Linq;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.CalendarDataAccess;
-using ZALDETIA.ConfigurationDataAccess;
-using ZALDETIA.IUpdatePKBusinessLogic;
 using Newtonsoft.Json.Linq;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 

@@ -4,19 +4,11 @@ using System.Text;
 using System.Data;
 using System.Data.SqlClient;
 
-using ZALDETIA.DataObject;
-using ZALDETIA.EngineeringClassLibrary;
-using ZALDETIA.HistoryService;
-using ZALDETIA.ICalendar.DataAccess;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.IStockUnitDataAccess;
-using ZALDETIA.LogUtility;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.IResourceSchedulingDataAccess;
 using ZALDETIA.CommonLibrary.PKConformanceRules;
 using FENMERO.ParadigmSqlRetry;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using ZALDETIA.RemoteDataAccessSQL.CommonData;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

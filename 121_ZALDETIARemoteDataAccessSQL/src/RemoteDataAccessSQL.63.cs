@@ -4,19 +4,16 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Linq;
 using System.Text;
-using ZALDETIA.LogUtility;
 using ZALDETIA.IDataAccess;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.User;
-using ZALDETIA.HistoryService;
 using System.Windows.Forms;
 
 
 using ZALDETIA.CommonLibrary.Preferences;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using FENMERO.ParadigmSqlRetry.Interfaces;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

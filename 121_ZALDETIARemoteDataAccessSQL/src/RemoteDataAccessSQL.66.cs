@@ -11,10 +11,7 @@ using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.RemoteDataAccessSQL.BOD;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using Calendar = ZALDETIA.CommonLibrary.Calendar;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

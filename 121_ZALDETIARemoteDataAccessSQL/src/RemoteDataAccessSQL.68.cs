@@ -10,18 +10,13 @@ using System.Text;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.MindManager;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using ZALDETIA.Messages;
-using ZALDETIA.ResourceSchedulingClassLibrary;
-using ZALDETIA.ResourceScheduling.DataAccess;
 using Newtonsoft.Json;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {
-    public class RemoteDataAccessSQL : ARemoteDataAccessSQL
+    public partial class RemoteDataAccessSQL : ARemoteDataAccessSQL
     {
-        private SqlServerRetry m_oRetry;
 
          private string GenerateRestorationStoredProcedure(string StoredProcedureName, SqlConnection ArchiveDatabaseConnection, SqlConnection CenterpointOrFENMERODatabaseConnection, string ArchiveDatabaseName, string ArchiveLinkedServer, bool IsCalnovioEnvironment, int? ThreadID, int? SPID, SqlTransaction ArchiveDatabaseTransaction, SqlTransaction CenterpointOrFENMERODatabaseTransaction)
          {

@@ -4,14 +4,11 @@ using System.Data;
 using System.Data.SqlClient;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {
-    public class RemoteDataAccessSQL : ZALDETIA.IDataAccess.ARemoteDataAccessSQL
+    public partial class RemoteDataAccessSQL : ZALDETIA.IDataAccess.ARemoteDataAccessSQL
     {
-        private FENMERO.ParadigmSqlRetry.SqlServer.SqlServerRetry m_oRetry = null;
-
         public override int[] ImportClientGroupingHierarchies(ZALDETIA.CommonLibrary.ClientGroupingHierarchyList recordsToImport, int distributorID, bool searchOnly)
         {
    

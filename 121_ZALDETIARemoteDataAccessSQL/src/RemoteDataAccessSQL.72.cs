@@ -9,14 +9,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
 	using System.Drawing;
 	using System.Linq;
 	using ZALDETIA.CommonLibrary;
-	using ZALDETIA.CommonLibrary.FileOutput;
 	using ZALDETIA.CommonLibrary.Quotation;
 	using ZALDETIA.IDataAccess;
-	using ZALDETIA.CommonLibrary.IntegrationAccess;
-	using ZALDETIA.IStockUnitDataAccess;
 	using ZALDETIA.StockUnitDataAccess;
-	using ZALDETIA.CommonLibrary.MemoryMappedHistory;
-	using ZALDETIA.CommonLibrary.Quotation.HistoryManagement;
 
 
 	public partial class RemoteDataAccessSQL : ZALDETIA.IDataAccess.ARemoteDataAccessSQL

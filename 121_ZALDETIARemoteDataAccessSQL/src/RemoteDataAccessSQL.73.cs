@@ -6,25 +6,11 @@ using System.Timers;
 using System.Drawing;
 using System.Runtime.Caching;
 
-using ZALDETIA.DataServices;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.RemoteDataAccessSQL;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.StockUnit.DataClasses;
-using ZALDETIA.CommonLibrary.ResourceScheduling.Calculation;
-using ZALDETIA.CommonLibrary.ResourceScheduling.DataClasses;
-using ZALDETIA.CommonLibrary.ResourceScheduling.DataClasses.Utility;
-using ZALDETIA.CommonLibrary.ResourceScheduling.DataClasses.OptimizerConfiguration;
-using ZALDETIA.CommonLibrary.ResourceScheduling.DataClasses.ProductionCalendarView;
-using ZALDETIA.CommonLibrary.ResourceScheduling.DataClasses.OptimizerConfiguration.Filters;
-using ZALDETIA.CommonLibrary.ResourceScheduling.DataClasses.OptimizerConfiguration.Policies;
-using ZALDETIA.CommonLibrary.ResourceScheduling.Calculation.ItemLookup;
-using ZALDETIA.ParadigmSqlRetry;
-using ZALDETIA.UnitConfigurationDataAccess;
 
-using ZALDETIA.HistoryService.Logging;
-using ZALDETIA.BaseCampIntegrationLibrary.BaseCampIntegrations;
 
 
 

@@ -4,31 +4,13 @@ using System.Data.SqlClient;
 using System.Net.Http;
 using System.Text;
 
-using ZALDETIA.Application;
-using ZALDETIA.Application.Assemblies;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Assemblies;
-using ZALDETIA.CommonLibrary.CollectionBase.ConfigurationXML;
-using ZALDETIA.CommonLibrary.CollectionBase.OrderStatuses;
-using ZALDETIA.CommonLibrary.CollectionBase.ProductCode;
-using ZALDETIA.CommonLibrary.CollectionBase.Quotations;
-using ZALDETIA.CommonLibrary.DocGenTemplate;
-using ZALDETIA.CommonLibrary.DocTracker;
-using ZALDETIA.CommonLibrary.LineItemsStockUnits;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.Optimization;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Quotation.SpecialOrderApproval;
-using ZALDETIA.CommonLibrary.ResourceScheduling;
-using ZALDETIA.StockUnit;
 using ZALDETIA.User;
-using ZALDETIA.WebFilesLibrary.Common;
-using ZALDETIA.WebServicesLibrary.Common;
-using ZALDETIA.WebServicesLibrary.Common.Utilities;
 
 using Environment = System.Environment;
 using CommandType = System.Data.CommandType;
-using ParadigmPlusApplicationConfiguration = ZALDETIA.ApplicationConfiguration.clsAppConfig;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -9,16 +9,9 @@ using System.Drawing;
 using MindFusion.Common;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.SessionObjectInfo;
-using ZALDETIA.CommonLibrary.TransferObjects;
-using ZALDETIA.CommonLibrary.TransferObjects.QueryObjects;
-using ZALDETIA.CommonLibrary.TransferObjects.ReturnObjects;
-using ZALDETIA.CommonLibrary.ProuductSupport;
 using System.Runtime.Caching;
 using Newtonsoft.Json;
-using ZALDETIA.CommonLibrary.Custom;
 using ZALDETIA.RemoteDataAccessSQL;
-using ZALDETIA.CommonLibrary.SchedulingData;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 

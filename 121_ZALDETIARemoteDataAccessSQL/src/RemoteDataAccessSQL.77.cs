@@ -7,22 +7,15 @@ using System.Data.SqlClient;
 
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
-using ZALDETIA.LogUtility;
-using ZALDETIA.DataAccess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Standards;
-using ZALDETIA.CommonLibrary.ApplicationConfiguration;
-using ZALDETIA.CommonLibrary.Management;
 using System.Security.Cryptography;
 using System.Runtime.InteropServices;
 using System.Drawing.Imaging;
-using ZALDETIA.UnitConfigurationDataAccess;
 using System.Net.Http;
 using Newtonsoft.Json;
 using BaseCampIntegrationLibrary;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.ResourceSchedulingDataAccess;
 using mom = MindFusion.Common;
 using System.Windows.Forms;
 

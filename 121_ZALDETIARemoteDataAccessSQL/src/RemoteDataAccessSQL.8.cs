@@ -13,7 +13,6 @@ using System.Security.Cryptography.X509Certificates;
 using System.Net.Security;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using FENMERO.ParadigmSqlRetry;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 

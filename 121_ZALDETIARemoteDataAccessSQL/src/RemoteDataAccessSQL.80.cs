@@ -4,14 +4,11 @@ using System.Linq;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.UpdatePKBusinessLogic;
-using ZALDETIA.HistoryService;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.User;
 using System.Data.SqlClient;
 using System.Data;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.Calendar;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -15,10 +15,7 @@ using FENMERO.ParadigmSqlRetry.SqlServer;
 using FENMERO.UnitConfigurationDataAccess;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Log;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.Configurators;
-using ZALDETIA.Configurators.AppCode;
 using ZALDETIA.IDataAccess;
 using Newtonsoft.Json;
 #endregion

@@ -6,7 +6,6 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Text;
 using ResourceSchedulingDataAccess;
-using ZALDETIA.DataServices;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
 #endregion

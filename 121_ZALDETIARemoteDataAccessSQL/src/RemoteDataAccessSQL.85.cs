@@ -13,7 +13,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
     using System.Data.Sql;
 	using System.Windows.Forms;
 	using System.Security.Cryptography;
-	using Parameter=ZALDETIA.CommonLibrary.Parameter;
 	using Paradigm.ApplicationConfiguration;
 	using ZALDETIA.ApplicationConfiguration;
 	using Paradigm.ApplicationConfiguration.DataAccessObjects;
@@ -22,10 +21,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
     using System.Net.Http;
     using System.Net.NetworkInformation;
     using System.Data.SqlTypes;
-    using ZALDETIA.Services.Common;
-    using ZALDETIA.Services.Logging;
 
-    using ZALDETIA.ApplicationConfiguration.Utilities.Encryption;
     using Paradigm.UnitConfiguration.DataAccess.DataAccessSQL.Reports;
     using Paradigm.UnitConfiguration.DataAccess.DataAccessSQL;
     using Paradigm.UnitConfiguration.DataAccess.SAA;

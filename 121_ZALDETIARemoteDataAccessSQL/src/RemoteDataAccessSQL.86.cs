@@ -13,29 +13,9 @@ using System.Runtime.InteropServices;
 //Dll reference
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Authentication;
-using ZALDETIA.CommonLibrary.Logging;
-using ZALDETIA.CommonLibrary.CreditCard;
-using ZALDETIA.CommonLibrary.EngravingPad;
-using ZALDETIA.CommonLibrary.HistoryReporting;
-using ZALDETIA.CommonLibrary.Imprinters;
-using ZALDETIA.CommonLibrary.Incentive;
 using ZALDETIA.CommonLibrary.Inventory;
-using ZALDETIA.CommonLibrary.Invoice;
-using ZALDETIA.CommonLibrary.Opportunity;
-using ZALDETIA.CommonLibrary.Orders;
-using ZALDETIA.CommonLibrary.WebCamera;
-using ZALDETIA.CommonLibrary.Size;
-using ZALDETIA.CommonLibrary.TimeZone;
-using ZALDETIA.CommonLibrary.Vendor;
-using ZALDETIA.CommonLibrary.UserReporting;
-using ZALDETIA.CommonLibrary.ClientToVendorRelationship;
-using ZALDETIA.CommonLibrary.ClientToVendorRelationship.AccountSales;
-using ZALDETIA.CommonLibrary.ClientToVendorRelationship.Commission;
 
-using ZALDETIA.CommonLibrary.PrintReports;
 using System.Xml.Serialization;
-using ZALDETIA.CommonLibrary.Bookmark;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -9,42 +9,23 @@ using System.Net.Http;
 using Newtonsoft.Json;
 
 
-using ZALDETIA.TransactionalEnvelope;
-using ZALDETIA.LogUtility;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.ConfigurableObjects;
-using ZALDETIA.CommonLibrary.ConfigurableObjects.MetaData;
-using ZALDETIA.CommonLibrary.ConfigurableObjects.MDMObjects;
 
-using ZALDETIA.CommonLibrary.DescriptionGenerator;
-using ZALDETIA.CommonLibrary.HistoryService;
 using ZALDETIA.CommonLibrary.ProductGroups;
 
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
-using ZALDETIA.DCS.DistributionOperations;
-using ZALDETIA.DCS.Inventory;
-using ZALDETIA.DCS.ProductRecommendation;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
-using ZALDETIA.CommonLibrary.DerivedProducts;
 
 
 using ZALDETIA.StockUnitDataAccess;
 
 
-using ZALDETIA.DCS.PackageEvaluation;
-using static ZALDETIA.CommonLibrary.BroadcastVerificationConstants;
 using System.ComponentModel.Design;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using System.Net.Http.Headers;
-using ZALDETIA.DCS.Game;
 
-using ZALDETIA.DCS.BaseCamp;
-using static ZALDETIA.CommonLibrary.BaseCampConstants;
 using BaseCampIntegrationLibrary;
 using System.Windows.Forms.VisualStyles;
-using ZALDETIA.DCS.BuildBuy;
-using ZALDETIA.DCS.ProgramDecisionUI;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

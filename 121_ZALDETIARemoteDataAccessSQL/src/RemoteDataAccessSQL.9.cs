@@ -6,12 +6,8 @@ using System.Data.SqlClient;
 using System.Data;
 
 
-using ZALDETIA.HistoryService;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.UnitConfigurationDataAccess;
-using ZALDETIA.ResourceSchedulingDataAccess;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using ZALDETIA.CommonLibrary;
 
 

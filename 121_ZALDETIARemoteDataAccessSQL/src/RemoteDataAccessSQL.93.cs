@@ -7,9 +7,7 @@ using System.Security.Cryptography;
 using System.Text;
 using System.Web.Compilation;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Core.Expressions;
 using ZALDETIA.CommonLibrary.StockUnits;
-using ZALDETIA.CommonLibrary.UnitConfigurations;
 using ZALDETIA.IDataAccess;
 using WeltaRia;
 using ZALDETIA.StockUnitDataAccess;
@@ -17,9 +15,6 @@ using Microsoft.Win32;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 using XMLHelper;
 using XMLHelper.Exceptions;
-using ZALDETIA.Core.Configuration;
-using ZALDETIA.CommonLibrary.Core.Users;
-using ZALDETIA.CommonLibrary.Events;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

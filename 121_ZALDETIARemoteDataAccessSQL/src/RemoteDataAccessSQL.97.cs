@@ -8,7 +8,6 @@ using ZALDETIA.CommonLibrary;
 using WeltaRia.WebCommon;
 using LogUtilityLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.Countries;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -4,10 +4,7 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Linq;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Notifications;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.ResourceSchedulingClassLibrary;
-using ZALDETIA.WebServicesCommon;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
 namespace ZALDETIA.RemoteDataAccessSQL

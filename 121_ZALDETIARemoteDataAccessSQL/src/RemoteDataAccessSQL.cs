@@ -77,8 +77,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// </summary>
         private const int CommandTimeOut = 90;
 
-        public override Guid UserID { get; set; }
-
         // The value of the canceledManfuacturingStatus const hard coded value was retrieved from the constant value set in
         // FENMERO's ManufacturingSideConfigComponentDataAccess.
         private const int canceledManufacturingStatus = 7;

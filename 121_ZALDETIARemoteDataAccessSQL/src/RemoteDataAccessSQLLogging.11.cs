@@ -10,8 +10,6 @@ using System.Data.SqlClient;
 using ZALDETIA.UpdatePKBusinessLogic;
 using ZALDETIA.RemoteDataAccessSQL;
 using System.Runtime.Caching;
-using ZALDETIA.BaseCampIntegrationLibrary;
-using ZALDETIA.DealerIntegration.Framework;
 using ResourceSchedulingClassLibrary;
 using MindFusion.Scheduling;
 

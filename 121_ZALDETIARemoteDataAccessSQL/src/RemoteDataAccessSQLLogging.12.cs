@@ -1,14 +1,9 @@
 using ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.MessageInterface.ASFMessages;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.PricingInformation;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Tools;
-using ZALDETIA.CommonLibrary.ValidationMessaging;
 using WeltaRia.WebCommon;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.WebWorker.Common;
 using LogUtility;
 using ParadigmSqlRetry;
 using ResourceSchedulingClassLibrary;

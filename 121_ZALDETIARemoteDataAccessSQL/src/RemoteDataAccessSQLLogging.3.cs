@@ -11,8 +11,6 @@ using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.StockUnits;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.IntegrationLog;
-using ZALDETIA.LogUtility;
-using ZALDETIA.Methode20;
 using WeltaRia.WebCommon;
 
 namespace ZALDETIA.RemoteDataAccessSQL

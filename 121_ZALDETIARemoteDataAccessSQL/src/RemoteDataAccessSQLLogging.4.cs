@@ -12,11 +12,9 @@ using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.User;
 using ApplicationConfiguration;
-using ZALDETIA.DataAccesLayerConfiguration;
 using MindFusion.Scheduling.WinForms;
 using ResourceSchedulingClassLibrary;
 using UnitConfigurationDataAccess;
-using ZALDETIA.Calendar.CapacityPlanning;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -5,22 +5,12 @@ using System.Globalization;
 
 using ZALDETIA.IDataAccess;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.ResourceSchedulingDataAccess;
-using ZALDETIA.UnitConfigurationDataAccess;
-using ZALDETIA.BaseCampIntegrationLibrary;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.Costing;
 using ZALDETIA.CommonLibrary.DealerVendor;
-using ZALDETIA.CommonLibrary.Dynamics;
-using ZALDETIA.CommonLibrary.Localization;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.PickerAndInfo;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Secondary;
-using ZALDETIA.CommonLibrary.Survival_Center;
-using ZALDETIA.Common.SiteSetting;
 using WeltaRia.WebCommon;
 
 namespace ZALDETIA.RemoteDataAccessSQL

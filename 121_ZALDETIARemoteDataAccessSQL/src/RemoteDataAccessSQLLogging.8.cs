@@ -6,11 +6,8 @@ using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.PKConformanceRules;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.CommonLibrary.Projects;
-using ZALDETIA.CommonLibrary.ProductDiscounts;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.Products;
 
 using WeltaRia.WebCommon;
 using ZALDETIA.IDataAccess;

@@ -4,11 +4,9 @@ using System.Data;
 using System.Reflection;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.RemoteDataAccessSQL;
-using ZALDETIA.DataObjects;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.ParadigmSQLRetry;
 using ZALDETIA.StockUnitDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL

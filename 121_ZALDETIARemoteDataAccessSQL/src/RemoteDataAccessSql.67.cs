@@ -7,7 +7,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
     using System.Linq;
     using ZALDETIA.ApplicationConfiguration;
     using System.Text;
-    using ZALDETIA.BaseCampIntegrationLibrary;
     using Newtonsoft.Json;
     using FENMERO.ParadigmSqlRetry.SqlServer;
     using MindFusion.Collections.Generic;

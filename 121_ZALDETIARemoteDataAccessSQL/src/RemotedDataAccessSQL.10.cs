@@ -4,26 +4,16 @@ using ZALDETIA.CommonLibrary;
 using System.Data;
 using System.Xml;
 
-using ZALDETIA.CommonLibrary.Splits;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.NameValue;
 
 using ZALDETIA.IDataAccess;
-using ZALDETIA.WebCommon;
 using ZALDETIA.UserManagement;
 
-using ZALDETIA.Qualification;
 using WeltaRia;
 using WeltaRia.BusinessLogic;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.Installation;
-using ZALDETIA.DealerIntegration.Framework;
 using System.Net.Configuration;
-using ZALDETIA.StockUnitDataAccess.ParadigmTables.StockUnitTableAdapters;
-using ZALDETIA.StockUnitDataAccess.ParadigmTables;
-using ZALDETIA.Logging;
-using ZALDETIA.ResourceScheduling.DataAccess;
-using ZALDETIA.Remotable;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

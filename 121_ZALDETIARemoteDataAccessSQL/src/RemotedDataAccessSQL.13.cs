@@ -1,5 +1,4 @@
 using System;
-using ZALDETIA.LogUtility;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -1,38 +1,9 @@
 namespace ZALDETIA.RemoteDataAccessSQL 
 {
     using ZALDETIA.CommonLibrary;
-    using ZALDETIA.CustomerReturnMaintenance;
-    using ZALDETIA.DataAccess;
     using ZALDETIA.IDataAccess;
-    using ZALDETIA.ImportExportLibrary;
-    using StockUnitAuxiliary = ZALDETIA.CommonLibrary.StockUnits.StockUnitAuxiliary;
-    using StockUnitAuxiliaries = ZALDETIA.CommonLibrary.StockUnits.StockUnitAuxiliaries;
-    using ZALDETIA.CommonLibrary.PriceAdjustments;
-    using ZALDETIA.IStockUnitDataAccess;
-    using ZALDETIA.MasterBillOfMaterial;
-    using ZALDETIA.MasterBillOfMaterial.MasterBillOfMaterialSettings;
-    using ZALDETIA.MasterBillOfMaterial.MasterSKU;
-    using ZALDETIA.MasterBillOfMaterial.MasterSKUCategory;
     using WeltaRia.WebCommon;
-    using ZALDETIA.PickPackMaintenance;
-    using ZALDETIA.QuickBuild3.Common;
-    using ZALDETIA.QuickBuild3.Common.Calendar;
-    using ZALDETIA.QuickBuild3.Common.Messages;
-    using ZALDETIA.QuickBuild3.Common.PriceTable;
-    using ZALDETIA.QuickBuild3.Common.ProgramMakeTime;
-    using ZALDETIA.QuickBuild3.Common.TeamCoverage;
-    using ZALDETIA.QuickBuild3.Common.UnitSchedulingRules;
-    using ZALDETIA.ReportingUtility.QuickBuilderReport;
-    using ZALDETIA.ReportingUtility.SchedulerProductionReport;
-    using ZALDETIA.ResourceSchedulingDataAccess.WorkCalendar;
-    using ZALDETIA.ResourceSchedulingDataAccess.WorkFlow;
-    using ZALDETIA.ResourceSchedulingLibrary;
-    using ZALDETIA.Schedule.Common.ProgramMakeTime;
-    using ZALDETIA.UnitBuild.Common.ProgramMakeTime;
-    using ZALDETIA.UnitConfigurationDataAccess;
-    using ZALDETIA.UnitConfigurationDataAccess.ObjectModels;
     using ZALDETIA.UpdatePKBusinessLogic;
-    using ZALDETIA.UpdatePKBusinessLogic.IntegrationItems;
     using System;
     using System.Collections.Generic;
     using System.Data;
@@ -42,7 +13,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
     using System.Runtime.Caching;
     using System.Web;
     using System.Windows.Forms;
-    using ZALDETIA.Schedule.Common;
 
     public partial class RemotedDataAccessSQL : ZALDETIA.IDataAccess.ARemoteDataAccessSQL, ZALDETIA.UserManagement.IUserManagementDataAccess
     {

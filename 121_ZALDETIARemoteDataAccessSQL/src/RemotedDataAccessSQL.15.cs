@@ -13,9 +13,7 @@ using ZALDETIA.CommonLibrary;
 using CommonLibrary.Serial;
 using WeltaRia.WebCommon;
 using WeltaRia.WebCommon.Encryption;
-using ZALDETIA.DataAccess.KitContainers;
 using ZALDETIA.UserManagement;
-using WeltaRia.WebCommon.Exceptions;
 
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.NameValue;

@@ -11,8 +11,6 @@ using ZALDETIA.CommonLibrary.Scheduling;
 using System.Runtime.InteropServices;
 using WeltaRia.WebCommon;
 using ZALDETIA.UserManagement;
-using ZALDETIA.ResourceScheduling;
-using ZALDETIA.CommonLibrary.WorkTray;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

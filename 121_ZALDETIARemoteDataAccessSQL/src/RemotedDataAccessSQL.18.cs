@@ -5,35 +5,24 @@ using System.Data.SqlClient;
 using System.Data.Common;
 
 #region Database Infrastructure namespaces
-using WeltaRia.SqlRetry;
 #endregion
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.Administration;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.DataServices;
 
-using ZALDETIA.PartDataAccess;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.ResourceSchedulingDataAccess;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using ZALDETIA.User;
 using ZALDETIA.UserManagement;
-using ZALDETIA.UnitConfigurationDataAccess;
 using WeltaRia.WebCommon;
-using ZALDETIA.BaseCampIntegrationLibrary.Data;
 using ZALDETIA.CommonLibrary.AdvancedSearch;
-using ZALDETIA.StockUnitDataAccess.ClassLibrary.Data;
 using System.Net.Http;
 using ZALDETIA.CommonLibrary.Brands;
 
 #region Calendar namespaces
-using ZALDETIA.Calendar.DataLayer;
-using ZALDETIA.UpdatePKBusinessLogic.Engineering.Pricing;
 #endregion
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -8,25 +8,13 @@ using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.UserManagement;
-using ZALDETIA.ResourceSchedulingDataAccess;
-using ZALDETIA.ResourceSchedulingClassLibrary;
-using ZALDETIA.Calendar;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.StockUnitDataAccess.OrderFactory;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.HSR;
 using ZALDETIA.UpdatePK;
-using ZALDETIA.LogUtil;
-using ZALDETIA.PaginationUi.Common.InterOpUtil;
-using ZALDETIA.ParadigmLite.BaseCampService;
-using ZALDETIA.CommonLibrary.Tms.Constants;
-using ZALDETIA.CommonLibrary.Tms.Entities;
-using ZALDETIA.CommonLibrary.Tms.Enumerations;
 using ZALDETIA.CommonLibrary.Quotation;
 using System.Net.Http;
 using System.Collections.Concurrent;
 using Newtonsoft.Json;
-using WeltaRia.InterOpUtil;
 using System.Linq;
 
 

@@ -1,7 +1,6 @@
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.SearchResult;
 using ZALDETIA.IDataAccess;
 using WeltaRia.WebCommon;
 using System;

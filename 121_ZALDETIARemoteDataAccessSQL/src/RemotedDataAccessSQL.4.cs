@@ -5,26 +5,11 @@ using System.Data;
 
 #region Refactoring usings
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.DiscountPlan;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.QuoteObject;
-using ZALDETIA.CommonLibrary.UnitConfiguration.Product.Core;
-using ZALDETIA.ConfigMgtDataAccess.DataAccess;
-using ZALDETIA.DatabaseManager;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.IStockUnitDataAccess;
-using ZALDETIA.IUnderPadPricingDataAccess;
-using ZALDETIA.LoginWebPartAPI;
-using ZALDETIA.LogUtility;
 using WeltaRia.WebCommon;
-using ZALDETIA.ParadigmSqlRetry;
-using ZALDETIA.Services.Contracts;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.UnderPadPricingDataAccess;
-using ZALDETIA.UnitConfigurationDataAccess;
 using ZALDETIA.User;
-using ZALDETIA.User.Object;
-using ZALDETIA.User.ScreenConfig;
 using ZALDETIA.UserManagement;
 using CommonLibrary.UnitConfiguration.Product.Core;
 using UnitConfigurationDataAccess;
@@ -32,7 +17,6 @@ using ResourceSchedulingDataAccess;
 using ZALDETIA.CommonLibrary.Scheduling;
 #endregion
 
-using ZALDETIA.Services.Contracts.QuoteIntegrationContracts;
 using MindFusion.Common;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.Services;
 using System.Data;
 using System.Data.SqlClient;
 

@@ -6,29 +6,13 @@ using System.Runtime.Remoting.Channels;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Calendars;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.LogUtility;
 using ZALDETIA.UserManagement;
-using ZALDETIA.WebServicesCommon;
-using ZALDETIA.CommonLibrary.RatingSoft;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.ResourceSchedulingClassLibrary;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.CommonLibrary.UnitConfigurationDataModels;
-using ZALDETIA.CommonLibrary.Reporting;
-using ZALDETIA.CommonLibrary.Equipment;
-using ZALDETIA.CommonLibrary.ResourceScheduling;
-using ZALDETIA.BaseCommonLibrary;
 using Newtonsoft.Json;
-using ZALDETIA.CommonLibrary.Schedule;
-using ZALDETIA.CommonLibrary.Dashboard;
-using ZALDETIA.CommonLibrary.Diagnostics;
-using ZALDETIA.CommonLibrary.UDF;
 using System.Linq;
-using ZALDETIA.UnitConfigurationDataAccess;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Stock;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

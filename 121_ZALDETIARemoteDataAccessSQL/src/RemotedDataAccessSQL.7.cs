@@ -12,7 +12,6 @@ using ZALDETIA.IDataAccess;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.User;
 using ZALDETIA.IntegrationLog;
-using ZALDETIA.IntegrationBase;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -4,18 +4,12 @@ using System.Data.SqlClient;
 using System.Collections.Generic;
 using System.Linq;
 
-using ZALDETIA.DataLayer;
-using ZALDETIA.LogUtility;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.ccResources;
 using ZALDETIA.IDataAccess;
-using UnitConfigDataAccess = ZALDETIA.UnitConfigurationDataAccess.UnitConfigDataAccessSQL;
-using ZALDETIA.StockingUnitDataAccess;
 using ZALDETIA.IntegrationLog;
-using ZALDETIA.BaseCampIntegration.RemoteDataAccessSQL;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -3,16 +3,8 @@ using System.Collections.Generic;
 using System.Data.SqlClient;
 using System.Net;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.AnalyticsUsageExport;
-using ZALDETIA.CommonLibrary.LoaderItems;
-using ZALDETIA.CommonLibrary.PropertyReplication;
-using ZALDETIA.SPIFF;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.Logging;
 using WeltaRia.WebCommon.Encryption;
-using WeltaRia.WebCommon.Encryption.Abstract;
-using WeltaRia.WebCommon.Encryption.Exceptions;
-using WeltaRia.WebCommon.Encryption.Internal.RSA;
 using PricingService;
 using ZALDETIA.User;
 using ZALDETIA.UserManagement;
@@ -24,15 +16,10 @@ using System.IO;
 using System.Runtime.Remoting;
 using System.Runtime.Remoting.Messaging;
 using System.Net.Http;
-using ZALDETIA.CommonLibrary.QC;
 using System.Runtime.Remoting.Channels.Tcp;
 using CalendarServer.DataAccess.RemoteDataAccessSQL;
 using FENMERO.UnitConfigurationDataAccess;
-using ZALDETIA.CommonLibrary.EventManagement;
-using ZALDETIA.CommonLibrary.Tenants;
-using ZALDETIA.CommonLibrary.Supplier;
 using StockUnitDataAccess.RemoteDataAccessSQL;
-using ZALDETIA.CommonLibrary.ErrorCodes;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

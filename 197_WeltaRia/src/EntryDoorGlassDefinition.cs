@@ -22,6 +22,17 @@ namespace WeltaRia
     /// <summary>One image of a glass definition, placed by Index and sized by Width and Height.</summary>
     public class EntryDoorGlassDefinitionImage
     {
+        public EntryDoorGlassDefinitionImage() { }
+
+        public EntryDoorGlassDefinitionImage(int DefinitionID, int Index, float Height, float Width, string ImageFileName)
+        {
+            this.DefinitionID = DefinitionID;
+            this.Index = Index;
+            this.Height = Height;
+            this.Width = Width;
+            this.ImageFileName = ImageFileName;
+        }
+
         public int DefinitionID { get; set; }
         public int Index { get; set; }
         public string ImageFileName { get; set; }

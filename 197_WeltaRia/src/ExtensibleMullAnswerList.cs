@@ -9,6 +9,19 @@ namespace WeltaRia
     public class ExtensibleMullAnswerList : ParadigmPlusArrayList
     {
         public ExtensibleMullAnswerList() : base() { }
+
+        /// <summary>The answer whose IntID is ID, else null.</summary>
+        public ExtensibleMullAnswer AnswerWithID(int ID)
+        {
+            foreach (ExtensibleMullAnswer oAnswer in this)
+            {
+                if (oAnswer.IntID == ID)
+                {
+                    return oAnswer;
+                }
+            }
+            return null;
+        }
         public ExtensibleMullAnswerList(int capacity) : base(capacity) { }
         public ExtensibleMullAnswerList(ICollection collection) : base(collection) { }
 

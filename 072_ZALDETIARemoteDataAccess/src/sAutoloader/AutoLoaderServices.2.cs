@@ -1,4 +1,7 @@
 namespace ZALDETIA.RemoteDataAccess.sAutoloader {
+    using WeltaRia.WebCommon;
+    using ZALDETIA.CommonLibrary;
+    using ZALDETIA.CommonLibrary.Quotation;
     using System.Diagnostics;
     using System.CodeDom;
     using System;

@@ -1,4 +1,7 @@
 namespace ZALDETIA.RemoteDataAccess.sAutoloader {
+    using WeltaRia.WebCommon;
+    using ZALDETIA.CommonLibrary;
+    using ZALDETIA.CommonLibrary.Quotation;
     using System.Web.Services;
     using System.ComponentModel;
     using System.Web.Services.Protocols;
@@ -107,7 +110,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
         
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/AddMachineInfo", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes AddMachineInfo(System.Guid userID, System.Guid machineID, string machineName, string machineInfo) {
+        public WeltaRia.WebCommon.ReturnCodes AddMachineInfo(System.Guid userID, System.Guid machineID, string machineName, string machineInfo) {
             // The array is matched to this method's parameters by position, so its order must
             // follow the signature: userID, machineID, machineName, machineInfo.
             object[] results = this.Invoke("AddMachineInfo", new object[] {
@@ -117,7 +120,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
                         machineInfo});
             // The server's status comes back as a ReturnCodes value in slot 0. Callers check it; a
             // non-success code is not turned into an exception here.
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public System.IAsyncResult BeginAddMachineInfo(System.Guid userID, System.Guid machineID, string machineName, string machineInfo, System.AsyncCallback callback, object asyncState) {
@@ -128,9 +131,9 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
                         machineInfo}, callback, asyncState);
         }
         
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes EndAddMachineInfo(System.IAsyncResult asyncResult) {
+        public WeltaRia.WebCommon.ReturnCodes EndAddMachineInfo(System.IAsyncResult asyncResult) {
             object[] results = this.EndInvoke(asyncResult);
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void AddMachineInfoAsync(System.Guid userID, System.Guid machineID, string machineName, string machineInfo) {
@@ -160,7 +163,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
         
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/AddMachineInfo2", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes AddMachineInfo2(System.Guid userID, System.Guid machineID, string machineName, string machineInfo, string internalIPAddress) {
+        public WeltaRia.WebCommon.ReturnCodes AddMachineInfo2(System.Guid userID, System.Guid machineID, string machineName, string machineInfo, string internalIPAddress) {
             // Same request as AddMachineInfo with one more trailing value, internalIPAddress. It
             // is a separate web method with its own SOAPAction and must not be routed to
             // AddMachineInfo.
@@ -171,7 +174,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
                         machineInfo,
                         internalIPAddress});
             // There are no ref or out parameters, so slot 0 is the only slot read.
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public System.IAsyncResult BeginAddMachineInfo2(System.Guid userID, System.Guid machineID, string machineName, string machineInfo, string internalIPAddress, System.AsyncCallback callback, object asyncState) {
@@ -183,9 +186,9 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
                         internalIPAddress}, callback, asyncState);
         }
         
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes EndAddMachineInfo2(System.IAsyncResult asyncResult) {
+        public WeltaRia.WebCommon.ReturnCodes EndAddMachineInfo2(System.IAsyncResult asyncResult) {
             object[] results = this.EndInvoke(asyncResult);
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void AddMachineInfo2Async(System.Guid userID, System.Guid machineID, string machineName, string machineInfo, string internalIPAddress) {
@@ -214,7 +217,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
         
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/AddDownloadInfo", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes AddDownloadInfo(System.Guid userID, System.Guid machineID, int autoloaderStatus, float avgTransferRate, string AutoloaderErrorDetail, int CacheRole, string UpgraderVersion) {
+        public WeltaRia.WebCommon.ReturnCodes AddDownloadInfo(System.Guid userID, System.Guid machineID, int autoloaderStatus, float avgTransferRate, string AutoloaderErrorDetail, int CacheRole, string UpgraderVersion) {
             // Seven values, in signature order. avgTransferRate is serialized as a
             // single-precision float, so values beyond float precision are rounded before sending.
             object[] results = this.Invoke("AddDownloadInfo", new object[] {
@@ -225,7 +228,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
                         AutoloaderErrorDetail,
                         CacheRole,
                         UpgraderVersion});
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public System.IAsyncResult BeginAddDownloadInfo(System.Guid userID, System.Guid machineID, int autoloaderStatus, float avgTransferRate, string AutoloaderErrorDetail, int CacheRole, string UpgraderVersion, System.AsyncCallback callback, object asyncState) {
@@ -241,9 +244,9 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
                         UpgraderVersion}, callback, asyncState);
         }
         
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes EndAddDownloadInfo(System.IAsyncResult asyncResult) {
+        public WeltaRia.WebCommon.ReturnCodes EndAddDownloadInfo(System.IAsyncResult asyncResult) {
             object[] results = this.EndInvoke(asyncResult);
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void AddDownloadInfoAsync(System.Guid userID, System.Guid machineID, int autoloaderStatus, float avgTransferRate, string AutoloaderErrorDetail, int CacheRole, string UpgraderVersion) {
@@ -276,7 +279,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
         
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetTotalFileChunk2", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes GetTotalFileChunk2(ref int totalChunk, string filename, long version) {
+        public WeltaRia.WebCommon.ReturnCodes GetTotalFileChunk2(ref int totalChunk, string filename, long version) {
             // totalChunk is both sent and returned. Its input value goes over the wire even though
             // the server's reply replaces it.
             object[] results = this.Invoke("GetTotalFileChunk2", new object[] {
@@ -285,7 +288,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
                         version});
             // results[1] is the chunk count from the server; the status code stays in slot 0.
             totalChunk = ((int)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         /// <summary>
@@ -299,12 +302,12 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
                         version}, callback, asyncState);
         }
         
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes EndGetTotalFileChunk2(System.IAsyncResult asyncResult, out int totalChunk) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetTotalFileChunk2(System.IAsyncResult asyncResult, out int totalChunk) {
             object[] results = this.EndInvoke(asyncResult);
             // Read back in the same slot as the blocking call: the count in slot 1, the
             // ReturnCodes value in slot 0.
             totalChunk = ((int)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetTotalFileChunk2Async(int totalChunk, string filename, long version) {
@@ -332,7 +335,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
         
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetServerConfigurators", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes GetServerConfigurators(ref string[] data, System.Guid UserID) {
+        public WeltaRia.WebCommon.ReturnCodes GetServerConfigurators(ref string[] data, System.Guid UserID) {
             // data is sent as the request's first element as well as returned, so whatever array
             // the caller passes is serialized with the request.
             object[] results = this.Invoke("GetServerConfigurators", new object[] {
@@ -341,7 +344,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
             // The caller's array reference is replaced by the array deserialized from the
             // response; it is not filled in place.
             data = ((string[])(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public System.IAsyncResult BeginGetServerConfigurators(string[] data, System.Guid UserID, System.AsyncCallback callback, object asyncState) {
@@ -350,10 +353,10 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
                         UserID}, callback, asyncState);
         }
         
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes EndGetServerConfigurators(System.IAsyncResult asyncResult, out string[] data) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetServerConfigurators(System.IAsyncResult asyncResult, out string[] data) {
             object[] results = this.EndInvoke(asyncResult);
             data = ((string[])(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetServerConfiguratorsAsync(string[] data, System.Guid UserID) {
@@ -378,7 +381,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
         
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetServerConfigurator", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes GetServerConfigurator(ref string[] data, System.Guid configuratorID) {
+        public WeltaRia.WebCommon.ReturnCodes GetServerConfigurator(ref string[] data, System.Guid configuratorID) {
             // Same layout as GetServerConfigurators, but keyed by configuratorID instead of a user
             // ID.
             object[] results = this.Invoke("GetServerConfigurator", new object[] {
@@ -387,7 +390,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
             // As above, data is replaced by the server's array and the original reference is left
             // untouched.
             data = ((string[])(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public System.IAsyncResult BeginGetServerConfigurator(string[] data, System.Guid configuratorID, System.AsyncCallback callback, object asyncState) {
@@ -396,10 +399,10 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
                         configuratorID}, callback, asyncState);
         }
         
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes EndGetServerConfigurator(System.IAsyncResult asyncResult, out string[] data) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetServerConfigurator(System.IAsyncResult asyncResult, out string[] data) {
             object[] results = this.EndInvoke(asyncResult);
             data = ((string[])(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetServerConfiguratorAsync(string[] data, System.Guid configuratorID) {
@@ -424,14 +427,14 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
         
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetAuthenticationTicket", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes GetAuthenticationTicket(ref string ticket) {
+        public WeltaRia.WebCommon.ReturnCodes GetAuthenticationTicket(ref string ticket) {
             // The only request value is ticket itself; there is no user or machine ID. Any
             // identity comes from the ZALDETIASoapHeaderValue header.
             object[] results = this.Invoke("GetAuthenticationTicket", new object[] {
                         ticket});
             // The caller's ticket string is replaced by the one in the response.
             ticket = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public System.IAsyncResult BeginGetAuthenticationTicket(string ticket, System.AsyncCallback callback, object asyncState) {
@@ -443,10 +446,10 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
         /// The ticket is returned through the out parameter and the status through the return
         /// value, matching the blocking call.
         /// </summary>
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes EndGetAuthenticationTicket(System.IAsyncResult asyncResult, out string ticket) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetAuthenticationTicket(System.IAsyncResult asyncResult, out string ticket) {
             object[] results = this.EndInvoke(asyncResult);
             ticket = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetAuthenticationTicketAsync(string ticket) {
@@ -470,7 +473,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
         
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetServerManifestForUser", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes GetServerManifestForUser(ref string xmlApplications, System.Guid userID) {
+        public WeltaRia.WebCommon.ReturnCodes GetServerManifestForUser(ref string xmlApplications, System.Guid userID) {
             // xmlApplications travels both ways. The caller's current text is sent along with
             // userID and then overwritten.
             object[] results = this.Invoke("GetServerManifestForUser", new object[] {
@@ -478,7 +481,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
                         userID});
             // The manifest comes back as a string and is not parsed here.
             xmlApplications = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public System.IAsyncResult BeginGetServerManifestForUser(string xmlApplications, System.Guid userID, System.AsyncCallback callback, object asyncState) {
@@ -487,10 +490,10 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
                         userID}, callback, asyncState);
         }
         
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes EndGetServerManifestForUser(System.IAsyncResult asyncResult, out string xmlApplications) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetServerManifestForUser(System.IAsyncResult asyncResult, out string xmlApplications) {
             object[] results = this.EndInvoke(asyncResult);
             xmlApplications = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetServerManifestForUserAsync(string xmlApplications, System.Guid userID) {
@@ -516,14 +519,14 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
         
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetApplicationName", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes GetApplicationName(ref string applicationName, System.Guid applicationID) {
+        public WeltaRia.WebCommon.ReturnCodes GetApplicationName(ref string applicationName, System.Guid applicationID) {
             // applicationName is sent as well as returned. The server's answer replaces it after
             // the call.
             object[] results = this.Invoke("GetApplicationName", new object[] {
                         applicationName,
                         applicationID});
             applicationName = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public System.IAsyncResult BeginGetApplicationName(string applicationName, System.Guid applicationID, System.AsyncCallback callback, object asyncState) {
@@ -532,10 +535,10 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
                         applicationID}, callback, asyncState);
         }
         
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes EndGetApplicationName(System.IAsyncResult asyncResult, out string applicationName) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetApplicationName(System.IAsyncResult asyncResult, out string applicationName) {
             object[] results = this.EndInvoke(asyncResult);
             applicationName = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetApplicationNameAsync(string applicationName, System.Guid applicationID) {
@@ -563,7 +566,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
         /// and any header in the response is not copied back.
         /// </summary>
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetListOfAutoloaderFiles", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes GetListOfAutoloaderFiles(ref string[] autoloaderFiles) {
+        public WeltaRia.WebCommon.ReturnCodes GetListOfAutoloaderFiles(ref string[] autoloaderFiles) {
             // autoloaderFiles is sent and then replaced. With no header, this call does not depend
             // on the header member being set.
             object[] results = this.Invoke("GetListOfAutoloaderFiles", new object[] {
@@ -571,7 +574,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
             // The caller's array reference is replaced by the server's list; a zero-length or
             // missing list is passed through as received.
             autoloaderFiles = ((string[])(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public System.IAsyncResult BeginGetListOfAutoloaderFiles(string[] autoloaderFiles, System.AsyncCallback callback, object asyncState) {
@@ -579,10 +582,10 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
                         autoloaderFiles}, callback, asyncState);
         }
         
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes EndGetListOfAutoloaderFiles(System.IAsyncResult asyncResult, out string[] autoloaderFiles) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetListOfAutoloaderFiles(System.IAsyncResult asyncResult, out string[] autoloaderFiles) {
             object[] results = this.EndInvoke(asyncResult);
             autoloaderFiles = ((string[])(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetListOfAutoloaderFilesAsync(string[] autoloaderFiles) {
@@ -605,7 +608,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
         }
         
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetListOfAutoloaderFilesWithVersions", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes GetListOfAutoloaderFilesWithVersions(ref string[] AutoloaderFiles, ref string[] Versions) {
+        public WeltaRia.WebCommon.ReturnCodes GetListOfAutoloaderFilesWithVersions(ref string[] AutoloaderFiles, ref string[] Versions) {
             // Both arrays are sent with the request and both are replaced from the response.
             object[] results = this.Invoke("GetListOfAutoloaderFilesWithVersions", new object[] {
                         AutoloaderFiles,
@@ -614,7 +617,7 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
             // the parameters swaps which array each one receives.
             AutoloaderFiles = ((string[])(results[1]));
             Versions = ((string[])(results[2]));
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public System.IAsyncResult BeginGetListOfAutoloaderFilesWithVersions(string[] AutoloaderFiles, string[] Versions, System.AsyncCallback callback, object asyncState) {
@@ -623,12 +626,12 @@ namespace ZALDETIA.RemoteDataAccess.sAutoloader {
                         Versions}, callback, asyncState);
         }
         
-        public ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes EndGetListOfAutoloaderFilesWithVersions(System.IAsyncResult asyncResult, out string[] AutoloaderFiles, out string[] Versions) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetListOfAutoloaderFilesWithVersions(System.IAsyncResult asyncResult, out string[] AutoloaderFiles, out string[] Versions) {
             object[] results = this.EndInvoke(asyncResult);
             // Same slot order as the blocking call.
             AutoloaderFiles = ((string[])(results[1]));
             Versions = ((string[])(results[2]));
-            return ((ZALDETIA.RemoteDataAccess.sAutoloader.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetListOfAutoloaderFilesWithVersionsAsync(string[] AutoloaderFiles, string[] Versions) {

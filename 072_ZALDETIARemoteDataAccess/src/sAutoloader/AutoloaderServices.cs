@@ -11,6 +11,9 @@ using WeltaRia.WebCommon;
 
 namespace ZALDETIA.RemoteDataAccess.sAutoloader
 {
+    using WeltaRia.WebCommon;
+    using ZALDETIA.CommonLibrary;
+    using ZALDETIA.CommonLibrary.Quotation;
 	[System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.0.30319.18408")]
 	[System.Diagnostics.DebuggerStepThroughAttribute()]
 	[System.ComponentModel.DesignerCategoryAttribute("code")]

@@ -1,4 +1,7 @@
 namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
+    using WeltaRia.WebCommon;
+    using ZALDETIA.CommonLibrary;
+    using ZALDETIA.CommonLibrary.Quotation;
     public partial class SecureServices : System.Web.Services.Protocols.SoapHttpClientProtocol {
         
         /// <summary>
@@ -38,7 +41,7 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// receives. The action string must also match the one the server expects.
         /// </summary>
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetResponsibilityCodes", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes GetResponsibilityCodes(ref string sXML) {
+        public WeltaRia.WebCommon.ReturnCodes GetResponsibilityCodes(ref string sXML) {
             // Invoke looks up this method by the name string to read its SOAP attributes, so the
             // string must equal the method name exactly. The Begin and Async variants pass the
             // same string and rely on this method's attributes, so renaming this method breaks all
@@ -50,7 +53,7 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
             // server's value, so the caller's original text is gone after the call. If the reply
             // carries no value, sXML ends up null.
             sXML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         /// <summary>
@@ -62,12 +65,12 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
                         sXML}, callback, asyncState);
         }
         
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes EndGetResponsibilityCodes(System.IAsyncResult asyncResult, out string sXML) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetResponsibilityCodes(System.IAsyncResult asyncResult, out string sXML) {
             // EndInvoke waits for the call to finish and rethrows any fault or transport error.
             // Call it once for each Begin, passing that Begin's IAsyncResult.
             object[] results = this.EndInvoke(asyncResult);
             sXML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         /// <summary>
@@ -101,7 +104,7 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         }
         
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetClientInstallers", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes GetClientInstallers(
+        public WeltaRia.WebCommon.ReturnCodes GetClientInstallers(
                     System.Guid[] ClientIDs, 
                     ref string sXML) {
             // The array order must match the parameter order: ClientIDs first, then sXML.
@@ -112,7 +115,7 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
                         sXML});
             // Index 1 is the first ref or out value in the response, not the second argument.
             sXML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         /// <summary>
@@ -128,10 +131,10 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// <summary>
         /// As in the synchronous call, index 1 is sXML, since ClientIDs is not returned.
         /// </summary>
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes EndGetClientInstallers(System.IAsyncResult asyncResult, out string sXML) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetClientInstallers(System.IAsyncResult asyncResult, out string sXML) {
             object[] results = this.EndInvoke(asyncResult);
             sXML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetClientInstallersAsync(System.Guid[] ClientIDs, string sXML) {
@@ -161,11 +164,11 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// Same wrapped literal binding: the parameter name sXML is the element name on the wire.
         /// </summary>
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetAccessoryManagement", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes GetAccessoryManagement(ref string sXML) {
+        public WeltaRia.WebCommon.ReturnCodes GetAccessoryManagement(ref string sXML) {
             object[] results = this.Invoke("GetAccessoryManagement", new object[] {
                         sXML});
             sXML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public System.IAsyncResult BeginGetAccessoryManagement(string sXML, System.AsyncCallback callback, object asyncState) {
@@ -177,10 +180,10 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// EndInvoke rethrows any error from the call. sXML is assigned only when it returns
         /// normally.
         /// </summary>
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes EndGetAccessoryManagement(System.IAsyncResult asyncResult, out string sXML) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetAccessoryManagement(System.IAsyncResult asyncResult, out string sXML) {
             object[] results = this.EndInvoke(asyncResult);
             sXML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetAccessoryManagementAsync(string sXML) {
@@ -206,11 +209,11 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// The element name sXML and the action string must match the server's.
         /// </summary>
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetCustomSetupCharges", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes GetCustomSetupCharges(ref string sXML) {
+        public WeltaRia.WebCommon.ReturnCodes GetCustomSetupCharges(ref string sXML) {
             object[] results = this.Invoke("GetCustomSetupCharges", new object[] {
                         sXML});
             sXML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public System.IAsyncResult BeginGetCustomSetupCharges(string sXML, System.AsyncCallback callback, object asyncState) {
@@ -222,10 +225,10 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// Index 0 is the return code and index 1 is sXML. Swapping the casts would fail at run
         /// time.
         /// </summary>
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes EndGetCustomSetupCharges(System.IAsyncResult asyncResult, out string sXML) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetCustomSetupCharges(System.IAsyncResult asyncResult, out string sXML) {
             object[] results = this.EndInvoke(asyncResult);
             sXML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetCustomSetupChargesAsync(string sXML) {
@@ -248,7 +251,7 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         }
         
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetUserCacheOptions", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes GetUserCacheOptions(
+        public WeltaRia.WebCommon.ReturnCodes GetUserCacheOptions(
                     ref string sSerializedCacheOptions, 
                     System.Guid UserID, 
                     System.Guid MachineID) {
@@ -261,7 +264,7 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
             // Only sSerializedCacheOptions comes back. UserID and MachineID are input only and are
             // never written back.
             sSerializedCacheOptions = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         /// <summary>
@@ -283,10 +286,10 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// <summary>
         /// Only sSerializedCacheOptions comes back. The IDs sent in Begin are not returned.
         /// </summary>
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes EndGetUserCacheOptions(System.IAsyncResult asyncResult, out string sSerializedCacheOptions) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetUserCacheOptions(System.IAsyncResult asyncResult, out string sSerializedCacheOptions) {
             object[] results = this.EndInvoke(asyncResult);
             sSerializedCacheOptions = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetUserCacheOptionsAsync(string sSerializedCacheOptions, System.Guid UserID, System.Guid MachineID) {
@@ -315,14 +318,14 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         }
         
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetFaxDataType", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes GetFaxDataType(out ZALDETIA.RemoteDataAccess.sParadigmPlus.FaxDataTypes FaxDataType) {
+        public WeltaRia.WebCommon.ReturnCodes GetFaxDataType(out ZALDETIA.CommonLibrary.FaxDataTypes FaxDataType) {
             // An empty argument array sends a request with no parameters at all. FaxDataType is
             // out only, so nothing of it is sent.
             object[] results = this.Invoke("GetFaxDataType", new object[0]);
             // The out value takes the same index 1 that ref strings use elsewhere, because it is
             // the only returned parameter.
-            FaxDataType = ((ZALDETIA.RemoteDataAccess.sParadigmPlus.FaxDataTypes)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            FaxDataType = ((ZALDETIA.CommonLibrary.FaxDataTypes)(results[1]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public System.IAsyncResult BeginGetFaxDataType(System.AsyncCallback callback, object asyncState) {
@@ -332,10 +335,10 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// <summary>
         /// FaxDataType is read from index 1, just as in the synchronous call.
         /// </summary>
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes EndGetFaxDataType(System.IAsyncResult asyncResult, out ZALDETIA.RemoteDataAccess.sParadigmPlus.FaxDataTypes FaxDataType) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetFaxDataType(System.IAsyncResult asyncResult, out ZALDETIA.CommonLibrary.FaxDataTypes FaxDataType) {
             object[] results = this.EndInvoke(asyncResult);
-            FaxDataType = ((ZALDETIA.RemoteDataAccess.sParadigmPlus.FaxDataTypes)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            FaxDataType = ((ZALDETIA.CommonLibrary.FaxDataTypes)(results[1]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetFaxDataTypeAsync() {
@@ -366,11 +369,11 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// </summary>
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetAllWarranties", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes GetAllWarranties(ref string SerializedData) {
+        public WeltaRia.WebCommon.ReturnCodes GetAllWarranties(ref string SerializedData) {
             object[] results = this.Invoke("GetAllWarranties", new object[] {
                         SerializedData});
             SerializedData = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         /// <summary>
@@ -386,10 +389,10 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// SerializedData is only the server's reply. Whatever the caller passed to Begin is not
         /// kept.
         /// </summary>
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes EndGetAllWarranties(System.IAsyncResult asyncResult, out string SerializedData) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetAllWarranties(System.IAsyncResult asyncResult, out string SerializedData) {
             object[] results = this.EndInvoke(asyncResult);
             SerializedData = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetAllWarrantiesAsync(string SerializedData) {
@@ -421,11 +424,11 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// </summary>
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetAllWarrantyLengths", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes GetAllWarrantyLengths(ref string SerializedData) {
+        public WeltaRia.WebCommon.ReturnCodes GetAllWarrantyLengths(ref string SerializedData) {
             object[] results = this.Invoke("GetAllWarrantyLengths", new object[] {
                         SerializedData});
             SerializedData = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         /// <summary>
@@ -437,10 +440,10 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
                         SerializedData}, callback, asyncState);
         }
         
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes EndGetAllWarrantyLengths(System.IAsyncResult asyncResult, out string SerializedData) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetAllWarrantyLengths(System.IAsyncResult asyncResult, out string SerializedData) {
             object[] results = this.EndInvoke(asyncResult);
             SerializedData = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetAllWarrantyLengthsAsync(string SerializedData) {
@@ -463,7 +466,7 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         }
         
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetDataSetFromLicensedProcedure", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes GetDataSetFromLicensedProcedure(string procedure, int iLicenseID, ref string sXML) {
+        public WeltaRia.WebCommon.ReturnCodes GetDataSetFromLicensedProcedure(string procedure, int iLicenseID, ref string sXML) {
             // procedure and iLicenseID are input only. sXML, the third parameter, is still read
             // from index 1, because only ref and out values follow the return code.
             object[] results = this.Invoke("GetDataSetFromLicensedProcedure", new object[] {
@@ -471,7 +474,7 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
                         iLicenseID,
                         sXML});
             sXML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         /// <summary>
@@ -487,10 +490,10 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// <summary>
         /// Index 1 is sXML even though it was the third argument.
         /// </summary>
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes EndGetDataSetFromLicensedProcedure(System.IAsyncResult asyncResult, out string sXML) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetDataSetFromLicensedProcedure(System.IAsyncResult asyncResult, out string sXML) {
             object[] results = this.EndInvoke(asyncResult);
             sXML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetDataSetFromLicensedProcedureAsync(string procedure, int iLicenseID, string sXML) {
@@ -520,14 +523,14 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// </summary>
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetClientDisclaimersForUser", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes GetClientDisclaimersForUser(System.Guid userID, System.Guid clientID, out string xml) {
+        public WeltaRia.WebCommon.ReturnCodes GetClientDisclaimersForUser(System.Guid userID, System.Guid clientID, out string xml) {
             // xml is an out parameter, not ref, so nothing of it is sent. Only userID and clientID
             // go out, and xml is filled from index 1 of the response.
             object[] results = this.Invoke("GetClientDisclaimersForUser", new object[] {
                         userID,
                         clientID});
             xml = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         /// <summary>
@@ -543,10 +546,10 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// <summary>
         /// xml is filled from index 1 of the response.
         /// </summary>
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes EndGetClientDisclaimersForUser(System.IAsyncResult asyncResult, out string xml) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetClientDisclaimersForUser(System.IAsyncResult asyncResult, out string xml) {
             object[] results = this.EndInvoke(asyncResult);
             xml = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void GetClientDisclaimersForUserAsync(System.Guid userID, System.Guid clientID) {
@@ -570,7 +573,7 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         }
         
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/AddToEmailQueue", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes AddToEmailQueue(System.Guid lineItemID, string fromAddress, string toAddresses, string body, string subject, string calendarText) {
+        public WeltaRia.WebCommon.ReturnCodes AddToEmailQueue(System.Guid lineItemID, string fromAddress, string toAddresses, string body, string subject, string calendarText) {
             // This call has no ref or out parameters, so the response holds only the return code
             // at index 0.
             object[] results = this.Invoke("AddToEmailQueue", new object[] {
@@ -580,7 +583,7 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
                         body,
                         subject,
                         calendarText});
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         /// <summary>
@@ -599,9 +602,9 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// <summary>
         /// EndInvoke rethrows any fault. Otherwise the only result is the return code.
         /// </summary>
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes EndAddToEmailQueue(System.IAsyncResult asyncResult) {
+        public WeltaRia.WebCommon.ReturnCodes EndAddToEmailQueue(System.IAsyncResult asyncResult) {
             object[] results = this.EndInvoke(asyncResult);
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void AddToEmailQueueAsync(System.Guid lineItemID, string fromAddress, string toAddresses, string body, string subject, string calendarText) {
@@ -636,7 +639,7 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         }
         
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/CheckUserAccessToResourceSchedules", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes CheckUserAccessToResourceSchedules(ref bool retVal, System.Guid UserID) {
+        public WeltaRia.WebCommon.ReturnCodes CheckUserAccessToResourceSchedules(ref bool retVal, System.Guid UserID) {
             // retVal is ref, so the caller's starting value is sent to the server along with
             // UserID. It is then overwritten from index 1. The cast unboxes, so a missing value at
             // index 1 throws instead of giving false.
@@ -644,7 +647,7 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
                         retVal,
                         UserID});
             retVal = ((bool)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         /// <summary>
@@ -661,10 +664,10 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// retVal is unboxed from index 1, so a missing value throws here as it does in the
         /// synchronous call.
         /// </summary>
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes EndCheckUserAccessToResourceSchedules(System.IAsyncResult asyncResult, out bool retVal) {
+        public WeltaRia.WebCommon.ReturnCodes EndCheckUserAccessToResourceSchedules(System.IAsyncResult asyncResult, out bool retVal) {
             object[] results = this.EndInvoke(asyncResult);
             retVal = ((bool)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void CheckUserAccessToResourceSchedulesAsync(bool retVal, System.Guid UserID) {
@@ -692,7 +695,7 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         }
         
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/CheckUserAvailability", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes CheckUserAvailability(ref string XML, System.Guid userID, System.DateTime[] dateTimes) {
+        public WeltaRia.WebCommon.ReturnCodes CheckUserAvailability(ref string XML, System.Guid userID, System.DateTime[] dateTimes) {
             // XML is ref and sent first. userID and dateTimes are input only, so index 1 of the
             // response is the new XML.
             object[] results = this.Invoke("CheckUserAvailability", new object[] {
@@ -700,7 +703,7 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
                         userID,
                         dateTimes});
             XML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         /// <summary>
@@ -716,10 +719,10 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// <summary>
         /// The XML passed to Begin is not kept. Only the server's XML is returned here.
         /// </summary>
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes EndCheckUserAvailability(System.IAsyncResult asyncResult, out string XML) {
+        public WeltaRia.WebCommon.ReturnCodes EndCheckUserAvailability(System.IAsyncResult asyncResult, out string XML) {
             object[] results = this.EndInvoke(asyncResult);
             XML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public void CheckUserAvailabilityAsync(string XML, System.Guid userID, System.DateTime[] dateTimes) {
@@ -747,11 +750,11 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         }
         
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/DeleteAppointment", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes DeleteAppointment(string AppointmentID) {
+        public WeltaRia.WebCommon.ReturnCodes DeleteAppointment(string AppointmentID) {
             // The response holds only the return code. The appointment ID is not echoed back.
             object[] results = this.Invoke("DeleteAppointment", new object[] {
                         AppointmentID});
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         public System.IAsyncResult BeginDeleteAppointment(string AppointmentID, System.AsyncCallback callback, object asyncState) {
@@ -762,9 +765,9 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
         /// <summary>
         /// The only result is the return code at index 0.
         /// </summary>
-        public ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes EndDeleteAppointment(System.IAsyncResult asyncResult) {
+        public WeltaRia.WebCommon.ReturnCodes EndDeleteAppointment(System.IAsyncResult asyncResult) {
             object[] results = this.EndInvoke(asyncResult);
-            return ((ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
         
         /// <summary>

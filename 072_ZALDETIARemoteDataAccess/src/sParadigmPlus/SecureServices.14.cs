@@ -1,15 +1,15 @@
 namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
+    using WeltaRia.WebCommon;
+    using ZALDETIA.CommonLibrary;
+    using ZALDETIA.CommonLibrary.Quotation;
     using System;
     using System.Web.Services;
     using System.Web.Services.Protocols;
     using System.Xml.Serialization;
     using System.ComponentModel;
     using ZALDETIA.ApplicationConfiguration;
-    using ZALDETIA.ApplicationConfiguration.Engine;
-    using ZALDETIA.RemoteDataAccess.DataImplementation;
     using ZALDETIA.User;
     using ZALDETIA.RemoteDataAccess;
-    using ZALDETIA.Runtime.Framework.MindFusion.Scheduling;
     
     
     public partial class SecureServices : System.Web.Services.Protocols.SoapHttpClientProtocol {

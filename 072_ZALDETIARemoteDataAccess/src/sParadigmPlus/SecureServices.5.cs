@@ -1,4 +1,7 @@
 namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
+    using WeltaRia.WebCommon;
+    using ZALDETIA.CommonLibrary;
+    using ZALDETIA.CommonLibrary.Quotation;
     using System.Web.Services;
     using System.ComponentModel;
     using System.Web.Services.Protocols;

@@ -1,4 +1,7 @@
 namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
+    using WeltaRia.WebCommon;
+    using ZALDETIA.CommonLibrary;
+    using ZALDETIA.CommonLibrary.Quotation;
     using System.Diagnostics;
     using System.Web.Services;
     using System.ComponentModel;
@@ -8,10 +11,6 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
     
 
     /// <remarks/>
-    [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.7.2558.0")]
-    [System.Diagnostics.DebuggerStepThroughAttribute()]
-    [System.ComponentModel.DesignerCategoryAttribute("code")]
-    [System.Web.Services.WebServiceBindingAttribute(Name="SecureServicesSoap", Namespace="http://tempuri.org/")]
     public partial class SecureServices : System.Web.Services.Protocols.SoapHttpClientProtocol {
         
         /// <remarks/>

@@ -1,4 +1,7 @@
 namespace ZALDETIA.RemoteDataAccess.sQuote {
+    using WeltaRia.WebCommon;
+    using ZALDETIA.CommonLibrary;
+    using ZALDETIA.CommonLibrary.Quotation;
     using System.Xml.Serialization;
     using System;
     

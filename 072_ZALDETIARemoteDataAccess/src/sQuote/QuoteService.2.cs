@@ -1,6 +1,9 @@
 #pragma warning disable 1591
 
 namespace ZALDETIA.RemoteDataAccess.sQuote {
+    using WeltaRia.WebCommon;
+    using ZALDETIA.CommonLibrary;
+    using ZALDETIA.CommonLibrary.Quotation;
     using System;
     using System.Web.Services;
     using System.Web.Services.Protocols;

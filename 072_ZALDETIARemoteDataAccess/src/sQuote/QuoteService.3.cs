@@ -1,4 +1,7 @@
 namespace ZALDETIA.RemoteDataAccess.sQuote {
+    using WeltaRia.WebCommon;
+    using ZALDETIA.CommonLibrary;
+    using ZALDETIA.CommonLibrary.Quotation;
     using System;
     using System.Web.Services;
     using System.Web.Services.Protocols;

@@ -1,10 +1,13 @@
 namespace ZALDETIA.RemoteDataAccess.sQuote {
+    using WeltaRia.WebCommon;
+    using ZALDETIA.CommonLibrary;
+    using ZALDETIA.CommonLibrary.Quotation;
+    using ZALDETIA.IDataAccess;
     using System.Xml.Serialization;
     using System;
     using System.Web.Services.Protocols;
     using System.ComponentModel;
     using System.Web.Services;
-    using ReturnCodes = JaltaTro.IRemoteDataAccess.Enumerations.ReturnCodes;
     
     
     public partial class QuoteService : System.Web.Services.Protocols.SoapHttpClientProtocol {

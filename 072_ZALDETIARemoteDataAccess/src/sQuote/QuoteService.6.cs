@@ -1,5 +1,8 @@
 namespace ZALDETIA.RemoteDataAccess.sQuote
 {
+    using WeltaRia.WebCommon;
+    using ZALDETIA.CommonLibrary;
+    using ZALDETIA.CommonLibrary.Quotation;
     using System.Xml.Serialization;
     using System;
     using System.Web.Services.Protocols;

@@ -1,4 +1,7 @@
 namespace ZALDETIA.RemoteDataAccess.sQuote {
+    using WeltaRia.WebCommon;
+    using ZALDETIA.CommonLibrary;
+    using ZALDETIA.CommonLibrary.Quotation;
     public partial class QuoteService : System.Web.Services.Protocols.SoapHttpClientProtocol {
         /// <summary>
         /// InOut means the ZALDETIASoapHeaderValue member is written into the request header and

@@ -1,10 +1,13 @@
 namespace ZALDETIA.RemoteDataAccess.sQuote {
+    using WeltaRia.WebCommon;
+    using ZALDETIA.CommonLibrary;
+    using ZALDETIA.CommonLibrary.Quotation;
     public partial class QuoteService : System.Web.Services.Protocols.SoapHttpClientProtocol {
 
         /// <remarks/>
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetAllCompressedMessagesForUser", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes GetAllCompressedMessagesForUser(System.Guid key, System.Guid userID, System.Guid machineID, ref string MessagesXML) {
+        public WeltaRia.WebCommon.ReturnCodes GetAllCompressedMessagesForUser(System.Guid key, System.Guid userID, System.Guid machineID, ref string MessagesXML) {
             // Invoke looks up this method by the name string and reads its SOAP attributes, so the
             // string must match the method name exactly. The array must list every parameter in
             // declared order, including the ref one, whose current value is sent in the request.
@@ -19,7 +22,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
             MessagesXML = ((string)(results[1]));
             // This code is the service's own status. Transport failures and SOAP faults are thrown
             // from Invoke and never arrive as a return code.
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
@@ -36,11 +39,11 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         }
 
         /// <remarks/>
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes EndGetAllCompressedMessagesForUser(System.IAsyncResult asyncResult, out string MessagesXML) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetAllCompressedMessagesForUser(System.IAsyncResult asyncResult, out string MessagesXML) {
             // EndInvoke blocks until the call finishes and rethrows any fault raised while it ran.
             object[] results = this.EndInvoke(asyncResult);
             MessagesXML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
@@ -85,7 +88,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         /// <remarks/>
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/GetCompressedQuotePackage", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes GetCompressedQuotePackage(System.Guid key, System.Guid userID, System.Guid machineID, System.Guid quoteID, ref string quotePackage) {
+        public WeltaRia.WebCommon.ReturnCodes GetCompressedQuotePackage(System.Guid key, System.Guid userID, System.Guid machineID, System.Guid quoteID, ref string quotePackage) {
             // Five values are sent in signature order. quotePackage is in-out, so whatever the
             // caller passes in is sent as well.
             object[] results = this.Invoke("GetCompressedQuotePackage", new object[] {
@@ -97,7 +100,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
             // Index 1 is the returned quotePackage, and it replaces the caller's string. Index 0
             // is always the return code.
             quotePackage = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
@@ -111,12 +114,12 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         }
 
         /// <remarks/>
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes EndGetCompressedQuotePackage(System.IAsyncResult asyncResult, out string quotePackage) {
+        public WeltaRia.WebCommon.ReturnCodes EndGetCompressedQuotePackage(System.IAsyncResult asyncResult, out string quotePackage) {
             // The out value exists only here in the Begin/End pattern, because
             // BeginGetCompressedQuotePackage takes quotePackage by value.
             object[] results = this.EndInvoke(asyncResult);
             quotePackage = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
@@ -147,7 +150,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         /// <remarks/>
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/InitializeAllMessagesForUser", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes InitializeAllMessagesForUser(ref System.Guid[] arKeys, System.Guid userID, System.Guid machineID) {
+        public WeltaRia.WebCommon.ReturnCodes InitializeAllMessagesForUser(ref System.Guid[] arKeys, System.Guid userID, System.Guid machineID) {
             // arKeys is the first parameter here, so it is first in the array. Order follows this
             // method's own signature, not the layout of the other calls.
             object[] results = this.Invoke("InitializeAllMessagesForUser", new object[] {
@@ -157,7 +160,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
             // The caller's reference is replaced by the array the server returned. The array
             // object that was passed in is not filled in place.
             arKeys = ((System.Guid[])(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
@@ -171,10 +174,10 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         }
 
         /// <remarks/>
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes EndInitializeAllMessagesForUser(System.IAsyncResult asyncResult, out System.Guid[] arKeys) {
+        public WeltaRia.WebCommon.ReturnCodes EndInitializeAllMessagesForUser(System.IAsyncResult asyncResult, out System.Guid[] arKeys) {
             object[] results = this.EndInvoke(asyncResult);
             arKeys = ((System.Guid[])(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
@@ -203,7 +206,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         /// <remarks/>
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/InitializeLineItemMasterHashCodes", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes InitializeLineItemMasterHashCodes(ref System.Guid[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID) {
+        public WeltaRia.WebCommon.ReturnCodes InitializeLineItemMasterHashCodes(ref System.Guid[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID) {
             // quoteID comes after machineID, matching the signature. Swapping two Guid arguments
             // would still compile but would send them to the wrong parameters.
             object[] results = this.Invoke("InitializeLineItemMasterHashCodes", new object[] {
@@ -214,7 +217,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
             // As with the message keys, the returned array replaces the caller's reference at
             // index 1.
             arKeys = ((System.Guid[])(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
@@ -227,10 +230,10 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         }
 
         /// <remarks/>
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes EndInitializeLineItemMasterHashCodes(System.IAsyncResult asyncResult, out System.Guid[] arKeys) {
+        public WeltaRia.WebCommon.ReturnCodes EndInitializeLineItemMasterHashCodes(System.IAsyncResult asyncResult, out System.Guid[] arKeys) {
             object[] results = this.EndInvoke(asyncResult);
             arKeys = ((System.Guid[])(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
@@ -260,7 +263,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         /// <remarks/>
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/InsertCompressedMessagesNQuotes", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes InsertCompressedMessagesNQuotes(System.Guid key, System.Guid userID, System.Guid machineID, System.Guid quoteID, int chunkSeq, char[] chunkData) {
+        public WeltaRia.WebCommon.ReturnCodes InsertCompressedMessagesNQuotes(System.Guid key, System.Guid userID, System.Guid machineID, System.Guid quoteID, int chunkSeq, char[] chunkData) {
             // There are no ref or out parameters, so the response array has length 1 and holds
             // only the return code. Each chunk is a separate call, and nothing here records which
             // chunkSeq values were sent or retries a failed chunk.
@@ -273,7 +276,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
                         chunkData});
             // A non-success code for one chunk does not throw. The caller has to check it before
             // sending the next chunk.
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
@@ -288,9 +291,9 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         }
 
         /// <remarks/>
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes EndInsertCompressedMessagesNQuotes(System.IAsyncResult asyncResult) {
+        public WeltaRia.WebCommon.ReturnCodes EndInsertCompressedMessagesNQuotes(System.IAsyncResult asyncResult) {
             object[] results = this.EndInvoke(asyncResult);
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
@@ -322,7 +325,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         /// <remarks/>
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/InsertCompressedMessagesNQuotes2", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes InsertCompressedMessagesNQuotes2(System.Guid key, System.Guid userID, System.Guid machineID, System.Guid quoteID, int chunkSeq, string chunkData) {
+        public WeltaRia.WebCommon.ReturnCodes InsertCompressedMessagesNQuotes2(System.Guid key, System.Guid userID, System.Guid machineID, System.Guid quoteID, int chunkSeq, string chunkData) {
             // Same layout as the char[] form, but the chunk travels as a string. The response
             // again holds only the return code.
             object[] results = this.Invoke("InsertCompressedMessagesNQuotes2", new object[] {
@@ -332,7 +335,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
                         quoteID,
                         chunkSeq,
                         chunkData});
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
@@ -347,9 +350,9 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         }
 
         /// <remarks/>
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes EndInsertCompressedMessagesNQuotes2(System.IAsyncResult asyncResult) {
+        public WeltaRia.WebCommon.ReturnCodes EndInsertCompressedMessagesNQuotes2(System.IAsyncResult asyncResult) {
             object[] results = this.EndInvoke(asyncResult);
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
@@ -381,7 +384,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         /// <remarks/>
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/InsertCompressedMessagesNQuotes3", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes InsertCompressedMessagesNQuotes3(ref long key, System.Guid userID, System.Guid machineID, System.Guid tableID, CompressedMessagesNQuotesTables type, int chunkSeq, [System.Xml.Serialization.XmlElementAttribute(DataType="base64Binary")] byte[] chunkData) {
+        public WeltaRia.WebCommon.ReturnCodes InsertCompressedMessagesNQuotes3(ref long key, System.Guid userID, System.Guid machineID, System.Guid tableID, CompressedMessagesNQuotesTables type, int chunkSeq, [System.Xml.Serialization.XmlElementAttribute(DataType="base64Binary")] byte[] chunkData) {
             // key is in-out: the long passed in is sent, and the server's value overwrites it from
             // index 1. chunkData is marked base64Binary, so it travels as base64 text of about
             // four characters per three bytes. For example, a 3000-byte chunk becomes 4000
@@ -397,7 +400,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
             // Because the caller's variable is overwritten, reusing the same variable for the next
             // chunk sends whatever key the server just returned.
             key = ((long)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
@@ -415,12 +418,12 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         }
 
         /// <remarks/>
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes EndInsertCompressedMessagesNQuotes3(System.IAsyncResult asyncResult, out long key) {
+        public WeltaRia.WebCommon.ReturnCodes EndInsertCompressedMessagesNQuotes3(System.IAsyncResult asyncResult, out long key) {
             // Index 1 holds the returned key even though the method's own return value is the
             // status code.
             object[] results = this.EndInvoke(asyncResult);
             key = ((long)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
@@ -455,7 +458,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         /// <remarks/>
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/DuplicatePONumberWithOrder", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes DuplicatePONumberWithOrder(string PONumber, System.Guid ClientID, string OrderNumber, ref bool Duplicate) {
+        public WeltaRia.WebCommon.ReturnCodes DuplicatePONumberWithOrder(string PONumber, System.Guid ClientID, string OrderNumber, ref bool Duplicate) {
             // Duplicate is in-out. Its initial value is sent with the request, and the server's
             // answer replaces it from index 1. ClientID sits between the two strings, so the order
             // matters for PONumber and OrderNumber.
@@ -467,7 +470,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
             // The caller should read Duplicate only after checking the return code. The server's
             // value is assigned here whatever that code is.
             Duplicate = ((bool)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
@@ -482,10 +485,10 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         }
 
         /// <remarks/>
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes EndDuplicatePONumberWithOrder(System.IAsyncResult asyncResult, out bool Duplicate) {
+        public WeltaRia.WebCommon.ReturnCodes EndDuplicatePONumberWithOrder(System.IAsyncResult asyncResult, out bool Duplicate) {
             object[] results = this.EndInvoke(asyncResult);
             Duplicate = ((bool)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
@@ -515,7 +518,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         /// <remarks/>
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/SaveCompressedQuoteToServer3", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes SaveCompressedQuoteToServer3(long[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID, string quoteLastUpdated, ref string sXML, string clientFormat, ZALDETIA.RemoteDataAccess.sQuote.QuoteStatus status, System.Guid QueueID, string quoteNumber, bool UpdateQuoteStatus) {
+        public WeltaRia.WebCommon.ReturnCodes SaveCompressedQuoteToServer3(long[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID, string quoteLastUpdated, ref string sXML, string clientFormat, ZALDETIA.CommonLibrary.Quotation.QuoteStatus status, System.Guid QueueID, string quoteNumber, bool UpdateQuoteStatus) {
             // Eleven values are sent in signature order. Only sXML is in-out, so the response has
             // two entries: the return code at index 0 and the new sXML at index 1.
             // quoteLastUpdated is sent as a string and is not parsed or checked here.
@@ -534,11 +537,11 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
             // sXML is overwritten with the server's value. After the call, the string that was
             // sent is no longer available through the caller's variable.
             sXML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
-        public System.IAsyncResult BeginSaveCompressedQuoteToServer3(long[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID, string quoteLastUpdated, string sXML, string clientFormat, ZALDETIA.RemoteDataAccess.sQuote.QuoteStatus status, System.Guid QueueID, string quoteNumber, bool UpdateQuoteStatus, System.AsyncCallback callback, object asyncState) {
+        public System.IAsyncResult BeginSaveCompressedQuoteToServer3(long[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID, string quoteLastUpdated, string sXML, string clientFormat, ZALDETIA.CommonLibrary.Quotation.QuoteStatus status, System.Guid QueueID, string quoteNumber, bool UpdateQuoteStatus, System.AsyncCallback callback, object asyncState) {
             // sXML is sent by value. The returned sXML comes only from
             // EndSaveCompressedQuoteToServer3 or the completion event.
             return this.BeginInvoke("SaveCompressedQuoteToServer3", new object[] {
@@ -556,19 +559,19 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         }
 
         /// <remarks/>
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes EndSaveCompressedQuoteToServer3(System.IAsyncResult asyncResult, out string sXML) {
+        public WeltaRia.WebCommon.ReturnCodes EndSaveCompressedQuoteToServer3(System.IAsyncResult asyncResult, out string sXML) {
             object[] results = this.EndInvoke(asyncResult);
             sXML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
-        public void SaveCompressedQuoteToServer3Async(long[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID, string quoteLastUpdated, string sXML, string clientFormat, ZALDETIA.RemoteDataAccess.sQuote.QuoteStatus status, System.Guid QueueID, string quoteNumber, bool UpdateQuoteStatus) {
+        public void SaveCompressedQuoteToServer3Async(long[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID, string quoteLastUpdated, string sXML, string clientFormat, ZALDETIA.CommonLibrary.Quotation.QuoteStatus status, System.Guid QueueID, string quoteNumber, bool UpdateQuoteStatus) {
             this.SaveCompressedQuoteToServer3Async(arKeys, userID, machineID, quoteID, quoteLastUpdated, sXML, clientFormat, status, QueueID, quoteNumber, UpdateQuoteStatus, null);
         }
 
         /// <remarks/>
-        public void SaveCompressedQuoteToServer3Async(long[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID, string quoteLastUpdated, string sXML, string clientFormat, ZALDETIA.RemoteDataAccess.sQuote.QuoteStatus status, System.Guid QueueID, string quoteNumber, bool UpdateQuoteStatus, object userState) {
+        public void SaveCompressedQuoteToServer3Async(long[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID, string quoteLastUpdated, string sXML, string clientFormat, ZALDETIA.CommonLibrary.Quotation.QuoteStatus status, System.Guid QueueID, string quoteNumber, bool UpdateQuoteStatus, object userState) {
             // As in the other async methods, the delegate is created once and reused for later
             // calls.
             if ((this.SaveCompressedQuoteToServer3OperationCompleted == null)) {
@@ -598,7 +601,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         /// <remarks/>
         [System.Web.Services.Protocols.SoapHeaderAttribute("ZALDETIASoapHeaderValue", Direction=System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethodAttribute("http://tempuri.org/SaveCompressedQuoteToServer4", RequestNamespace="http://tempuri.org/", ResponseNamespace="http://tempuri.org/", Use=System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle=System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes SaveCompressedQuoteToServer4(long[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID, string quoteLastUpdated, ref string sXML, string clientFormat, ZALDETIA.RemoteDataAccess.sQuote.QuoteStatus status, System.Guid QueueID, string quoteNumber, bool UpdateQuoteStatus, bool KeepCertifiedStatus) {
+        public WeltaRia.WebCommon.ReturnCodes SaveCompressedQuoteToServer4(long[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID, string quoteLastUpdated, ref string sXML, string clientFormat, ZALDETIA.CommonLibrary.Quotation.QuoteStatus status, System.Guid QueueID, string quoteNumber, bool UpdateQuoteStatus, bool KeepCertifiedStatus) {
             // This has the same layout as SaveCompressedQuoteToServer3, with KeepCertifiedStatus
             // appended as the twelfth value. The two bool arguments are adjacent, so swapping them
             // would still compile but would send each flag to the other parameter.
@@ -618,11 +621,11 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
             // As in the previous save, index 1 is the returned sXML and it replaces the caller's
             // string.
             sXML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
-        public System.IAsyncResult BeginSaveCompressedQuoteToServer4(long[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID, string quoteLastUpdated, string sXML, string clientFormat, ZALDETIA.RemoteDataAccess.sQuote.QuoteStatus status, System.Guid QueueID, string quoteNumber, bool UpdateQuoteStatus, bool KeepCertifiedStatus, System.AsyncCallback callback, object asyncState) {
+        public System.IAsyncResult BeginSaveCompressedQuoteToServer4(long[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID, string quoteLastUpdated, string sXML, string clientFormat, ZALDETIA.CommonLibrary.Quotation.QuoteStatus status, System.Guid QueueID, string quoteNumber, bool UpdateQuoteStatus, bool KeepCertifiedStatus, System.AsyncCallback callback, object asyncState) {
             // The begin form must keep the same twelve values in the same order as the blocking
             // form, because both are matched against one signature.
             return this.BeginInvoke("SaveCompressedQuoteToServer4", new object[] {
@@ -641,19 +644,19 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         }
 
         /// <remarks/>
-        public ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes EndSaveCompressedQuoteToServer4(System.IAsyncResult asyncResult, out string sXML) {
+        public WeltaRia.WebCommon.ReturnCodes EndSaveCompressedQuoteToServer4(System.IAsyncResult asyncResult, out string sXML) {
             object[] results = this.EndInvoke(asyncResult);
             sXML = ((string)(results[1]));
-            return ((ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes)(results[0]));
+            return ((WeltaRia.WebCommon.ReturnCodes)(results[0]));
         }
 
         /// <remarks/>
-        public void SaveCompressedQuoteToServer4Async(long[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID, string quoteLastUpdated, string sXML, string clientFormat, ZALDETIA.RemoteDataAccess.sQuote.QuoteStatus status, System.Guid QueueID, string quoteNumber, bool UpdateQuoteStatus, bool KeepCertifiedStatus) {
+        public void SaveCompressedQuoteToServer4Async(long[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID, string quoteLastUpdated, string sXML, string clientFormat, ZALDETIA.CommonLibrary.Quotation.QuoteStatus status, System.Guid QueueID, string quoteNumber, bool UpdateQuoteStatus, bool KeepCertifiedStatus) {
             this.SaveCompressedQuoteToServer4Async(arKeys, userID, machineID, quoteID, quoteLastUpdated, sXML, clientFormat, status, QueueID, quoteNumber, UpdateQuoteStatus, KeepCertifiedStatus, null);
         }
 
         /// <remarks/>
-        public void SaveCompressedQuoteToServer4Async(long[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID, string quoteLastUpdated, string sXML, string clientFormat, ZALDETIA.RemoteDataAccess.sQuote.QuoteStatus status, System.Guid QueueID, string quoteNumber, bool UpdateQuoteStatus, bool KeepCertifiedStatus, object userState) {
+        public void SaveCompressedQuoteToServer4Async(long[] arKeys, System.Guid userID, System.Guid machineID, System.Guid quoteID, string quoteLastUpdated, string sXML, string clientFormat, ZALDETIA.CommonLibrary.Quotation.QuoteStatus status, System.Guid QueueID, string quoteNumber, bool UpdateQuoteStatus, bool KeepCertifiedStatus, object userState) {
             if ((this.SaveCompressedQuoteToServer4OperationCompleted == null)) {
                 this.SaveCompressedQuoteToServer4OperationCompleted = new System.Threading.SendOrPostCallback(this.OnSaveCompressedQuoteToServer4OperationCompleted);
             }

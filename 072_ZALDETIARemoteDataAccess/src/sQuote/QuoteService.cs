@@ -1,4 +1,7 @@
 namespace ZALDETIA.RemoteDataAccess.sQuote {
+    using WeltaRia.WebCommon;
+    using ZALDETIA.CommonLibrary;
+    using ZALDETIA.CommonLibrary.Quotation;
     /// <remarks/>
     [System.CodeDom.Compiler.GeneratedCodeAttribute("System.Web.Services", "4.7.2556.0")]
     [System.Diagnostics.DebuggerStepThroughAttribute()]
@@ -204,7 +207,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
             
         /// <remarks/>
         public QuoteService(WeltaRia.WebCommon.SessionToken session, string sessionID) {
-			this.Url = RemoteDataAccess.Properties.Settings.Default.RemoteDataAccess_sParadigmPlus_SecureServices;
+			this.Url = global::ZALDETIA.RemoteDataAccess.Properties.Settings.Default.RemoteDataAccess_sParadigmPlus_SecureServices;
 			if ((this.IsLocalFileSystemWebService(this.Url) == true)) {
                 this.UseDefaultCredentials = true;
                 this.useDefaultCredentialsSetExplicitly = false;
@@ -231,7 +234,7 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
 
         /// <remarks/>
         public QuoteService() {
-			this.Url = RemoteDataAccess.Properties.Settings.Default.RemoteDataAccess_sQuote_QuoteService;
+			this.Url = global::ZALDETIA.RemoteDataAccess.Properties.Settings.Default.RemoteDataAccess_sQuote_QuoteService;
 			if ((this.IsLocalFileSystemWebService(this.Url) == true)) {
                 this.UseDefaultCredentials = true;
                 this.useDefaultCredentialsSetExplicitly = false;

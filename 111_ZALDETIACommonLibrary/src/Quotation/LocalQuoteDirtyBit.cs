@@ -14,6 +14,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         FromCloudButDontKill,
         QuoteHeader,
         Clean = None,
-        Dirty = UploadToServer
+        Dirty = UploadToServer,
+        DIRTY_EDIT_REMOTE = UploadToCache
 	} 
 }

@@ -3,6 +3,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	public enum ProductionStatus
 	{
 		None,
-		InProduction
+		InProduction,
+		Produced
 	}
 }

@@ -49,6 +49,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         Estimate,
         InBetween,
         QuoteUnknown,
-        InProcessing
+        InProcessing,
+        Undefined = None,
+        FULLY_DELETED = Deleted
 	}
 }

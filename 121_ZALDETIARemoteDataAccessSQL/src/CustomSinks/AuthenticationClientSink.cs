@@ -2,7 +2,6 @@ using System;
 using System.Runtime.Remoting.Messaging;
 using System.Runtime.Remoting.Channels;
 using System.IO;
-using ZALDETIA.Services.HistoryLog;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary;
 
@@ -35,7 +34,7 @@ namespace ZALDETIA.RemoteDataAccessSQL.CustomSinks
                 CallContext.SetData("RemotedDataAccessAuthStatus", status);
             }
             else
-                CallContext.SetData("RemotedDataAccessAuthStatus", RemotedDataAccessAuthStatus.Success);
+                CallContext.SetData("RemotedDataAccessAuthStatus", RemotedDataAccessAuthStatus.Sucess);
 
             return;
         }

@@ -1,7 +1,6 @@
 using System.Runtime.Remoting.Messaging;
 using System.Runtime.Remoting.Channels;
 using System.IO;
-using ZALDETIA.Services.HistoryLog;
 using ZALDETIA.IDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL.CustomSinks

@@ -4,6 +4,7 @@ using System.Net.Http;
 using System.Net.Http.Headers;
 using System.Text;
 using Newtonsoft.Json;
+using User = ZALDETIA.User;
 
 namespace WeltaRia
 {

@@ -10,7 +10,7 @@ namespace CustomExtensions
         /// </summary>
         /// <param name="data">Data that we are interning</param>
         /// <returns>Interned data, otherwise the data if null we send it back</returns>
-        public static string SafeIntern(string data)
+        public static string SafeIntern(this string data)
         {
             // string.Intern throws ArgumentNullException on null, so null is returned unchanged
             // instead.

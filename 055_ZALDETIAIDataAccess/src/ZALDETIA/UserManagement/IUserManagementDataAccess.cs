@@ -16,7 +16,7 @@ namespace ZALDETIA.UserManagement
 	{
 		ClientDataList GetClientInfo(Guid ClientID);
 		UserDataMgtList GetUserInfo(Guid userID);
-		clsMachineList GetMachinesCorrespondingTo(Guid userID);
+		ZALDETIA.AutoloaderLib.Shared.clsMachineList GetMachinesCorrespondingTo(Guid userID);
 		void InsertNewUser(UserDataMgt user, UserClientDataList ClientList);
 		void DeleteClient(Guid ClientID);
 		void DeleteUser(Guid userID);

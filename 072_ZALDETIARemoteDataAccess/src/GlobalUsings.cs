@@ -1,0 +1,3 @@
+// The files name CommonLibrary's sub-namespace by its short name (Quotation.X) from inside namespace
+// ZALDETIA.RemoteDataAccess: this alias reaches it.
+global using Quotation = global::ZALDETIA.CommonLibrary.Quotation;

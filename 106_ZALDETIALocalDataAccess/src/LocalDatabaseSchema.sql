@@ -1,0 +1,60 @@
+-- The local database's tables and columns that the local data access's quote, user, security and stock unit SQL names
+-- (SQLite; clsDataAccess creates a missing .db3 file from it). Types: GUID for IDs that the code reads as Guid, INT for
+-- the values it reads as Int32, BIT for flags it reads as bool, REAL for prices, DATETIME for dates, TEXT otherwise.
+CREATE TABLE Quotes (
+    QuoteID GUID PRIMARY KEY NOT NULL,
+    UserID GUID, ClientID GUID, ContactID GUID, TwoStepCompanyID GUID, ProjectID INT, CurrencyID INT,
+    QuoteName TEXT, ProjectName TEXT, QuoteNumber TEXT, PONumber TEXT, SalesRepCode TEXT, IntegrationID TEXT,
+    Opportunity TEXT, Field1 TEXT,
+    Status INT, QuoteLocation INT, QuoteType INT, ChildType INT, ErrorStatus INT, FlagStatus INT, Dirty INT,
+    ReadOnly INT, HasChildQuotes INT, HasNoManufacturerLines INT, HasLinesThatHaveNotBeenOrdered INT, IsInvoiced INT,
+    AllLinesPastLRD BIT, QuoteShell INT, PartialDataOnly INT, ManufacturingStatus INT, WorkflowQueueStatus INT,
+    UploadTryCount INT, QueuedForBackGroundProcess INT, WBCCategories INT, TabletQuoteType INT,
+    TotalDealerPrice REAL, TotalTwoStepPrice REAL, TotalCustomerPrice REAL,
+    CreationDate DATETIME, LastServerUpdate DATETIME, BookDate DATETIME, EarliestLRD DATETIME, FollowUpDate DATETIME,
+    SiteMeasurementDate DATETIME,
+    ContactName TEXT, JobName TEXT, JobName2 TEXT, JobAddress TEXT, JobAddress2 TEXT, JobCity TEXT, JobState TEXT,
+    JobZip TEXT, JobPhone TEXT, JobBusinessPhone TEXT, JobBusinessPhone2 TEXT, JobMobilePhone TEXT, JobMobilePhone2 TEXT
+);
+CREATE TABLE QuotesToQuotes (
+    ParentQuoteID GUID NOT NULL, ChildQuoteID GUID NOT NULL, Comment TEXT, ParentQuoteNumber TEXT, ChildQuoteNumber TEXT,
+    ChildType INT, PRIMARY KEY (ParentQuoteID, ChildQuoteID)
+);
+CREATE TABLE UserRecentQuotes (
+    QuotationID GUID NOT NULL, UserID GUID NOT NULL, LastUpdate DATETIME, OpenForManufacturer INT,
+    PRIMARY KEY (QuotationID, UserID)
+);
+CREATE TABLE LineItemMaster (
+    LineItemMasterID GUID PRIMARY KEY NOT NULL, QuoteID GUID, HashCode TEXT, HashCodeNoLineItemNumbers TEXT,
+    HashCodeLineItemNumbers TEXT
+);
+CREATE TABLE Users (
+    UserID GUID PRIMARY KEY NOT NULL, GroupID GUID, UserName TEXT, UserNameEnc TEXT, UserPasswordEnc TEXT, SecurityXML TEXT
+);
+CREATE TABLE Groups (GroupID GUID PRIMARY KEY NOT NULL, GroupName TEXT, GroupSecurityXML TEXT);
+CREATE TABLE Clients (
+    ClientID GUID PRIMARY KEY NOT NULL, ClientName TEXT, IntegrationID TEXT, Status INT, ClientSecurityXML TEXT
+);
+CREATE TABLE UsersToClients (UserID GUID NOT NULL, ClientID GUID NOT NULL, PRIMARY KEY (UserID, ClientID));
+CREATE TABLE Configurators (
+    ConfiguratorID GUID PRIMARY KEY NOT NULL, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT,
+    ClassName TEXT, SecondaryClassName TEXT, LastUpdateCheck DATETIME, TTL INT,
+    PrefLastUpdated DATETIME, GCLastUpdated DATETIME, GCSLastUpdated DATETIME
+);
+CREATE TABLE Brands (BrandID INT PRIMARY KEY NOT NULL, DisplayName TEXT);
+CREATE TABLE StockUnits (
+    ID INT PRIMARY KEY NOT NULL, MigrationID GUID, SKUNumber TEXT, ClientID GUID, StockUnitLevel INT, ConfiguratorType INT,
+    BrandID INT, PKVendorID INT, Token TEXT, OriginalDescription TEXT, OverrideDescription TEXT, IntegrationID TEXT,
+    UnitConfigurationComp BLOB, UnitConfigHashCode TEXT, UnitConfigHashCodeCheckDigit INT, Notes TEXT, ReferenceDrawing TEXT,
+    LastModified DATETIME, EffectiveFrom DATETIME, EffectiveTo DATETIME, StockUnitStatus INT, Deleted BIT
+);
+CREATE TABLE StockUnitVersions (SKUID INT PRIMARY KEY NOT NULL, Version INT);
+CREATE TABLE StockUnitsToStockUnits (ParentSKUID INT NOT NULL, ChildSKUID INT NOT NULL, LineNumber INT, Deleted BIT);
+CREATE TABLE StockUnitPricing (
+    ID INT PRIMARY KEY NOT NULL, SKUID INT, ChildClientID GUID, EffectiveFrom DATETIME, EffectiveTo DATETIME,
+    OverrideDealerPrice REAL, Deleted BIT
+);
+CREATE TABLE StockUnitPriceModActions (
+    ID INT PRIMARY KEY NOT NULL, StockUnitPricingID INT, ModName TEXT, ModOrder INT, Action INT, ActionAmount REAL, Deleted BIT
+);
+CREATE TABLE StockUnitHashes (SKUID INT NOT NULL, HashingMethod INT, HashCode TEXT, Checksum INT, Deleted BIT);

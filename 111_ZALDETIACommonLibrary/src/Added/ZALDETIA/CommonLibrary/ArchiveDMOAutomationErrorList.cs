@@ -1,0 +1,11 @@
+// ArchiveDMOAutomationErrorList: missing from the first commit; written from its callers (121).
+using System;
+
+namespace ZALDETIA.CommonLibrary
+{
+    public class ArchiveDMOAutomationErrorList : ZALDETIA.CommonLibrary.WELLERIABinarySerializationList<ArchiveDMOAutomationError>
+    {
+        protected override short BinarySerializeVersion { get { return 1; } }
+        protected override Type ChildObjectType { get { return typeof(ArchiveDMOAutomationError); } }
+    }
+}

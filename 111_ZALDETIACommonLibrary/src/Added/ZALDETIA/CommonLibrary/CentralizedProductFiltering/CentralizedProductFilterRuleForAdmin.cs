@@ -1,0 +1,7 @@
+// CentralizedProductFilterRuleForAdmin: missing from the first commit; written from its callers (055 ARemoteDataAccessSQL, 121).
+namespace ZALDETIA.CommonLibrary.CentralizedProductFiltering
+{
+    public class CentralizedProductFilterRuleForAdmin
+    {
+    }
+}

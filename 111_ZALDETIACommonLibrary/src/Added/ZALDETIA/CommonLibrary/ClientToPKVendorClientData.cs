@@ -1,0 +1,7 @@
+// ClientToPKVendorClientData: missing from the first commit; written from its callers (055 ARemoteDataAccessSQL, 121).
+namespace ZALDETIA.CommonLibrary
+{
+    public class ClientToPKVendorClientData
+    {
+    }
+}

@@ -1,0 +1,7 @@
+// IntegrationLogSource: missing from the first commit; written from its callers (055 ARemoteDataAccessSQL, 121).
+namespace ZALDETIA.IntegrationLog
+{
+    public class IntegrationLogSource
+    {
+    }
+}

@@ -1,0 +1,9 @@
+// ServerProcessingAuditMessageList: missing from the first commit; written from its callers (055 ARemoteDataAccessSQL, 121).
+using System.Collections.Generic;
+
+namespace ZALDETIA.IntegrationLog
+{
+    public class ServerProcessingAuditMessageList : List<ServerProcessingAuditMessage>
+    {
+    }
+}

@@ -1,0 +1,43 @@
+using System;
+using System.IO;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.CommonLibrary.Quotation;
+using ZALDETIA.LocalDataAccess;
+
+namespace Suite.Tests
+{
+    public class LocalDataAccessTests
+    {
+        // The local data access as the application object makes it, on a SQLite file that it creates in a new folder
+        // (the program builds its paths with backslashes: MONO_IOMAP=all).
+        private static clsDataAccess CreateLocalDataAccess(out string folder)
+        {
+            folder = Path.Combine(Path.GetTempPath(), "lda" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            clsApplicationConfiguration appConfig = new clsApplicationConfiguration(folder, true);
+            clsDataAccess lda = new clsDataAccess(appConfig.ClientTaxCodeLocation, folder, appConfig.BrandFilter, appConfig);
+            lda.Initialize(folder + @"\centerpoint.db3");
+            lda.UserID = Guid.NewGuid();
+            return lda;
+        }
+
+        [Fact]
+        public void AddQuote_SavesTheQuoteRecord_AndReadsItBack()
+        {
+            clsDataAccess lda = CreateLocalDataAccess(out string folder);
+            clsQuotation quote = new clsQuotation();
+            quote.QuotationID = Guid.NewGuid();
+            quote.QuotationName = "Kitchen windows";
+
+            Assert.True(lda.AddQuote(quote));
+
+            var info = lda.GetQuoteLimitedInfo(quote.QuotationID, false);
+            Assert.Equal(quote.QuotationID, info.QuoteID);
+            Assert.Equal("Kitchen windows", info.QuoteName);
+            Assert.Contains(quote.QuotationID, lda.GetUserRecentQuoteIDs(lda.UserID));
+            lda.Dispose();
+            Directory.Delete(folder, true);
+        }
+    }
+}
