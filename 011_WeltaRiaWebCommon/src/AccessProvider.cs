@@ -70,7 +70,36 @@ namespace WeltaRia.WebCommon
 		InvalidDeviceForUser,
 		ServerUpdating,
         IncompatibleVersion,
-        FileNotFound
+        FileNotFound,
+        // Codes the data access names that no member above stands for.
+        Failure,
+        AccessDenied,
+        MethodNotImplemented,
+        AlreadyLoggedIn,
+        AlreadyUpToDate,
+        FAILURE_DUPLICATE_KEY,
+        // Other names the data access uses for the codes above (same values). Keep them last:
+        // a member without a value after them would take the number after the alias.
+        SUCCESS = Success, SUCCESSFUL = Success, success = Success, LoginSuccessful = Success,
+        LOGIN_SUCCESS = Success, LOGIN_SUCCESSFUL = Success, DataSucessfullyLoaded = Success,
+        InvalidSession = InvalidSessionID, INVALIDSESSION = InvalidSessionID, INVALIDSESSIONID = InvalidSessionID,
+        InvalidSessionKey = InvalidSessionID, InvalidUserSession = InvalidSessionID, SESSION_TIMED_OUT = InvalidSessionID,
+        SESSION_HAS_EXPIRED = InvalidSessionID, WebLoggedOut = InvalidSessionID, NotLoggedIn = InvalidSessionID,
+        UserIsNotLoggedIn = InvalidSessionID, USER_NEEDS_LOGIN = InvalidSessionID, LOGINNEEDED = InvalidSessionID,
+        NotAuthenticated = InvalidSessionID, InvalidMethodCall = InvalidSessionID, UL_FAILURE = InvalidSessionID,
+        InvalidLogin = BadUserNameOrPassword, LOGIN_INVALID = BadUserNameOrPassword, LoginFailure = BadUserNameOrPassword,
+        unableToLogOn = BadUserNameOrPassword, invalidCredentials = BadUserNameOrPassword, AUTHENTICATION_ERROR = BadUserNameOrPassword,
+        PASSWORDEXPIRED = PasswordExpired, passwordExpired = PasswordExpired, passwordAboutToExpire = SuccessButPasswordAboutToExpire,
+        SERVERTIMEOUT = NetworkProblems, CantConnect = NetworkProblems,
+        FAILURE = Failure, GeneralFailure = Failure, Unsuccessful = Failure,
+        UnknownError = SystemError, UNKNOWN_ERROR = SystemError, GeneralError = SystemError, UnhandledException = SystemError,
+        DATA_ACCESS_ERROR = SystemError, DATA_ACCESS_UNKNOWN_ERROR = SystemError,
+        DATA_ACCESS_VERSION_ERROR = IncompatibleVersion, SERVERNOTUPTODATE = IncompatibleVersion,
+        SERVICE_VERSION_IS_TOO_OLD = IncompatibleVersion, ServerIncompatibleWithClientExt = IncompatibleVersion,
+        QuoteServiceDLLMismatch = IncompatibleVersion,
+        NO_ACCESS = AccessDenied, RDAMETHODNOTIMPLEMENTED = MethodNotImplemented, DATA_ACCESS_NOT_SUPPORTED = MethodNotImplemented,
+        Abort = Canceled, ThreadAbort = Canceled, DATA_ACCESS_THREADSTOPPED = Canceled,
+        QuoteAlreadyLocked = QuoteLocked, objectIsAlreadyLocked = QuoteLocked, NoData = DataNotFoundInDatabase
 	}
 
     /// <summary>

@@ -11,6 +11,13 @@ using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.User;
 using ResourceSchedulingClassLibrary;
+using ZALDETIA.CommonLibrary.ABTesting;
+using ZALDETIA.CommonLibrary.DealerVendor;
+using ZALDETIA.CommonLibrary.MessageOfTheDay;
+using ZALDETIA.CommonLibrary.StockUnits;
+using ZALDETIA.IDataAccess;
+using ZALDETIA.UpdatePKBusinessLogic;
+using ZALDETIA.WCF;
 
 namespace ZALDETIA.RemoteDataAccess
 {

@@ -2,7 +2,7 @@ using System;
 using System.Collections;using System.Collections.Generic;
 using System.Diagnostics;using System.Data;using System.Runtime.InteropServices;
 using System.Security.Permissions;using ZALDETIA.CommonLibrary;using ZALDETIA.IDataAccess; using System.IO;
-using ZALDETIA.CommonLibrary.StockUnits;using System.Threading;using ZALDETIA.CommonTypes;
+using ZALDETIA.CommonLibrary.StockUnits;using System.Threading;
 using ResourceSchedulingClassLibrary;using WeltaRia.WebCommon;
 
 namespace ZALDETIA.RemoteDataAccess
@@ -100,6 +100,19 @@ namespace ZALDETIA.RemoteDataAccess
         public void UpdateConfirmedByForQuotes(string quoteIDs, Guid userID)
         {
             throw new NotImplementedException("Confirmation is not implemented for external users.");
+        }
+        /// <summary>
+        /// Always throws, as UpdateConfirmedByForQuotes does.
+        /// </summary>
+        public void UpdateConfirmedByForAppointments(string appointmentIDs, Guid userID)
+        {
+            throw new NotImplementedException("Confirmation is not implemented for external users.");
+        }
+        /// <summary>
+        /// Leaves historicalInfo as it is: no history for external users.
+        /// </summary>
+        public void GetScheduledQuoteTaskHistory(int quoteTaskID, ref DataTable historicalInfo)
+        {
         }
         /// <summary>
         /// Returns null for external users, so callers must check for null before using the result.

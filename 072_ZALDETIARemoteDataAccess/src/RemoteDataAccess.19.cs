@@ -11,6 +11,7 @@ using System.Linq;
 
 using WeltaRia.WebCommon;
 using ZALDETIA.User;
+using ZALDETIA.AutoloaderLib;
 
 
 using ZALDETIA.RemoteDataAccess.sAutoloader;

@@ -11,10 +11,8 @@ using ZALDETIA.IDataAccess;
 using WeltaRia.WebCommon;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.Series;
 using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.ApplicationConfiguration;
-using UpdatePKBusinessLogic;
 
 namespace ZALDETIA.RemoteDataAccess
 {

@@ -9,9 +9,7 @@ using ZALDETIA.IDataAccess;
 
 using Ionic.Zip;
 
-using WebServicesCommon;
 using ZALDETIA.CommonLibrary;
-using ApplicationConfiguration;
 
 using ZALDETIA.User;
 

@@ -12,8 +12,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.IDataAccess;
-using UpdatePKBusinessLogic;
-using Calendar;
 using ResourceSchedulingClassLibrary;
 using WeltaRia.WebCommon;
 

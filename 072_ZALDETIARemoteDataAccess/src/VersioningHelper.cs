@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.Versioning;
+using ZALDETIA.AutoloaderLib;
 
 namespace ZALDETIA.RemoteDataAccess
 {

@@ -15,7 +15,7 @@ namespace WeltaRia
     /// </summary>
     public class ParadigmPlusAppConfig
     {
-        private readonly string m_sConfigFile;
+        private string m_sConfigFile;
 
         public ParadigmPlusAppConfig(string configFile)
         {

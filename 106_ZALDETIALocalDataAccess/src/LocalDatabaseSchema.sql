@@ -58,3 +58,9 @@ CREATE TABLE StockUnitPriceModActions (
     ID INT PRIMARY KEY NOT NULL, StockUnitPricingID INT, ModName TEXT, ModOrder INT, Action INT, ActionAmount REAL, Deleted BIT
 );
 CREATE TABLE StockUnitHashes (SKUID INT NOT NULL, HashingMethod INT, HashCode TEXT, Checksum INT, Deleted BIT);
+CREATE TABLE MessageQueue (
+    MessageID GUID PRIMARY KEY NOT NULL, UserID GUID, QuoteID GUID, MessageText TEXT, MessageDate DATETIME,
+    MessageName TEXT, BackGroundProcessing BIT, DisplayMessageToUser BIT, ProcessingFinished BIT, MessageRead BIT,
+    ErrorOccurred BIT, LocallyIssued BIT, ReasonForLocalDL INT, OverWriteLocalQuote BIT, Priority INT
+);
+CREATE TABLE MessageQueueProcessingErrors (MessageID GUID NOT NULL, ErrorMessage TEXT);

@@ -32,6 +32,12 @@ namespace ZALDETIA.CommonLibrary
             return value == null ? string.Empty : value.Replace("'", "''");
         }
 
+        /// <summary>The text with its single quotes removed; null gives an empty string.</summary>
+        public static string MakeSQLStatementSafeNoQuotes(string value)
+        {
+            return value == null ? string.Empty : value.Replace("'", string.Empty);
+        }
+
         /// <summary>A SQL Server expression that gives 1 (as bit) when the column exists, else 0.</summary>
         public static string GetDoesColumnExistAsBitQueryText(string schema, string table, string column)
         {

@@ -15,5 +15,42 @@ namespace ZALDETIA.CommonLibrary
 
         [DllImport("gdi32.dll")]
         public static extern bool DeleteObject(IntPtr hObject);
+
+        [DllImport("user32.dll")]
+        private static extern int GetSystemMetrics(int nIndex);
+
+        /// <summary>The layouts the touch screens ask the on-screen keyboard for.</summary>
+        public enum TouchKeyboardLayout { Default, Full, Numeric, AlphaNumeric, AlphaExtended, USEnglish }
+
+        private const string TouchKeyboardProgram = "TabTip";
+
+        /// <summary>True when the machine has a touch digitizer that is ready (SM_DIGITIZER); false where Windows' call is missing.</summary>
+        public static bool IsTouchEnabledMachine()
+        {
+            const int SM_DIGITIZER = 94, NID_READY = 0x80;
+            try
+            {
+                return (GetSystemMetrics(SM_DIGITIZER) & NID_READY) != 0;
+            }
+            catch (Exception ex) when (ex is DllNotFoundException || ex is EntryPointNotFoundException)
+            {
+                return false;
+            }
+        }
+
+        /// <summary>Starts Windows' touch keyboard where the machine has it; the layout is the keyboard's own setting.</summary>
+        public static void DisplayTouchKeyboard(TouchKeyboardLayout layout)
+        {
+            string path = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonProgramFiles), @"microsoft shared\ink\" + TouchKeyboardProgram + ".exe");
+            if (System.IO.File.Exists(path))
+                System.Diagnostics.Process.Start(path);
+        }
+
+        /// <summary>Closes the touch keyboard that DisplayTouchKeyboard started.</summary>
+        public static void HideTouchKeyboard()
+        {
+            foreach (System.Diagnostics.Process process in System.Diagnostics.Process.GetProcessesByName(TouchKeyboardProgram))
+                process.Kill();
+        }
     }
 }

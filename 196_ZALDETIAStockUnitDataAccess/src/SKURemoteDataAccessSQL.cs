@@ -6,10 +6,8 @@ using System.Collections.Generic;
 using System.Text;
 using System.Linq;
 
-using ZALDETIA.CommonLibrary.AIMS;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.StockUnits;
-using ZALDETIA.CommonLibrary.Licensing;
 using ZALDETIA.CommonLibrary;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 

@@ -634,14 +634,6 @@ namespace WeltaRia
     /// </summary>
     public class GenericQuestionToAnswer : IEquatable<GenericQuestionToAnswer>
     {
-        public GenericQuestionToAnswer() { }
-
-        public GenericQuestionToAnswer(Guid QuestionID, Guid AnswerID)
-        {
-            this.QuestionID = QuestionID;
-            this.AnswerID = AnswerID;
-        }
-
         /// <summary>
         /// Gets or sets the question unique identifier.
         /// </summary>
