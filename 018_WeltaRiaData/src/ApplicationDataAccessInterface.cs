@@ -51,6 +51,8 @@ namespace WeltaRia.Data
         /// The question is a grille app question.
         /// </summary>
         GrilleApp,
+        None = Unspecified,
+        NotSet = Unspecified
     }
 
     /// <summary>

@@ -36,7 +36,10 @@ namespace WeltaRia.Data
             ProductTree = 11,
             BomTemplates = 12,
             SchemaVersion = 13,
-            BusinessSegmentCode = 14
+            BusinessSegmentCode = 14,
+            Dimension,
+            AttributeDictionary = Attribute,
+            Price = PricingAttribute
         }
 
         /// <summary>

@@ -69,7 +69,7 @@ namespace WeltaRia.Data
 							group = new QuestionGroup();
 							group.ID = groupID;
 							group.Name = Translate(reader["GroupName"].ToString(),
-                                                   TranslationTables.ClassLibrary_Questions_80_Group_Text_Info,
+                                                   TranslationTables.QuestionGroups,
                                                    group.ID.ToString(), "GroupName", EnableTranslator, Translator);
 							group.BackendName = (string) reader["groupbackendname"];
 							group.GroupOrder = Convert.ToInt32(reader["GroupOrder"]);
@@ -86,17 +86,17 @@ namespace WeltaRia.Data
                                     // must be reached.
                                     if (reader["QuestionGroupInfoLinkURL"] != System.DBNull.Value)
                                         group.InfoLinkURL = Translate(reader["QuestionGroupInfoLinkURL"].ToString(),
-                                                                      TranslationTables.ClassLibrary_Questions_80_Group_Text_Info,
+                                                                      TranslationTables.QuestionGroups,
                                                                       groupID.ToString(), "InfoLinkURL",
                                                                       EnableTranslator, Translator);
                                     if (reader["QuestionGroupInfoLinkIconURL"] != System.DBNull.Value)
                                         group.InfoLinkIconURL = Translate(reader["QuestionGroupInfoLinkIconURL"].ToString(),
-                                                                          TranslationTables.ClassLibrary_Questions_80_Group_Text_Info,
+                                                                          TranslationTables.QuestionGroups,
                                                                           groupID.ToString(), "InfoLinkIconURL",
                                                                           EnableTranslator, Translator);
                                     if (reader["QuestionGroupInfoLinkToolTipMessage"] != System.DBNull.Value)
                                         group.InfoLinkToolTipMessage = Translate(reader["QuestionGroupInfoLinkToolTipMessage"].ToString(),
-                                                                                 TranslationTables.ClassLibrary_Questions_80_Group_Text_Info,
+                                                                                 TranslationTables.QuestionGroups,
                                                                                  groupID.ToString(), "InfoLinkToolTipMessage",
                                                                                  EnableTranslator, Translator);
                                 }
@@ -123,7 +123,7 @@ namespace WeltaRia.Data
 						// Only the exact value 1 counts as true. For example, 2 gives false here,
 						// while PreserveOnTransform below treats any positive value as true.
 						question.DefinesStandard = Convert.ToInt32(reader["DefinesStandard"]) == 1; 
-                        question.DisplayName = Translate(reader["DisplayName"].ToString(), TranslationTables.ClassLibrary_Questions_400_Text, question.QuestionID.ToString(), "DisplayName", EnableTranslator, Translator);
+                        question.DisplayName = Translate(reader["DisplayName"].ToString(), TranslationTables.Questions, question.QuestionID.ToString(), "DisplayName", EnableTranslator, Translator);
 
 						Object defaultAnswerVal = reader["DefaultAnswer"];
 						if (defaultAnswerVal != System.DBNull.Value)
@@ -141,7 +141,7 @@ namespace WeltaRia.Data
                             if (defaultAnswerVal != System.DBNull.Value)
                             {
                                 question.InfoLinkURL = Translate(defaultAnswerVal.ToString(), 
-                                                                TranslationTables.ClassLibrary_Questions_400_Text, 
+                                                                TranslationTables.Questions, 
                                                                 question.QuestionID.ToString(), "InfoLinkURL", 
                                                                 EnableTranslator, Translator);
                             }
@@ -150,7 +150,7 @@ namespace WeltaRia.Data
                             if (defaultAnswerVal != System.DBNull.Value)
                             {
                                 question.InfoLinkIconURL = Translate(defaultAnswerVal.ToString(),
-                                                                     TranslationTables.ClassLibrary_Questions_400_Text,
+                                                                     TranslationTables.Questions,
                                                                      question.QuestionID.ToString(), "InfoLinkIconURL",
                                                                      EnableTranslator, Translator);
                             }
@@ -159,7 +159,7 @@ namespace WeltaRia.Data
                             if (defaultAnswerVal != System.DBNull.Value)
                             {
                                 question.MarketingText = Translate(defaultAnswerVal.ToString(),
-                                                                   TranslationTables.ClassLibrary_Questions_400_Text, 
+                                                                   TranslationTables.Questions, 
                                                                    question.QuestionID.ToString(), "InfoLinkToolTipMessage", 
                                                                    EnableTranslator, Translator);
                             }
@@ -353,14 +353,14 @@ namespace WeltaRia.Data
 						question.UOMConversion = Convert.ToBoolean(Convert.ToInt32(reader["uomConversion"]));
                         // Layout question names are translated from their own table, which is
                         // separate from the one used for window questions.
-                        question.DisplayName = Translate(reader["DisplayName"].ToString(), TranslationTables.ClassLibrary_HardCodedXmlStrings_167, question.QuestionID.ToString(), "DisplayName", EnableTranslator, Translator);
+                        question.DisplayName = Translate(reader["DisplayName"].ToString(), TranslationTables.LayoutQuestions, question.QuestionID.ToString(), "DisplayName", EnableTranslator, Translator);
 						bool visible = Convert.ToBoolean(Convert.ToInt32(reader["Visible"]));
 						question.Visible = visible;
 						question.DefaultVisible = visible;						
 						question.LayoutQuestionType = (LayoutQuestionTypes) Convert.ToInt32(reader["LayoutQuestionType"]);
 						question.BackendName = (string) reader["BackendName"];
 						if (SchemaVersion >= DBSchemaVersions.SchemaVersion_RMW_PK370_2020_2_0)
-							AddInfoLinks("LayoutQuestions", question, reader, TranslationTables.ClassLibrary_HardCodedXmlStrings_167, question.QuestionID.ToString(), EnableTranslator, Translator);
+							AddInfoLinks("LayoutQuestions", question, reader, TranslationTables.LayoutQuestions, question.QuestionID.ToString(), EnableTranslator, Translator);
 
 						if (SchemaVersion >= DBSchemaVersions.SchemaVersion_1_3 && reader["IncludeInAttributeDisplay"] != System.DBNull.Value)
 							question.IncludeInAttributeDisplay = Convert.ToBoolean(reader["IncludeInAttributeDisplay"]);

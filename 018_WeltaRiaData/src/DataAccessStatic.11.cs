@@ -111,7 +111,7 @@ namespace WeltaRia.Data
 									}
 									string nodeID = record.TreeID.ToString();
 									record.RawName = reader["Name"].ToString();
-									record.TranslatedName = Translate(record.RawName, TranslationTables.ProductTree, nodeID, "Name", enableTranslator, translator);
+									record.TranslatedName = Translate(record.RawName, TranslationTables.Tree, nodeID, "Name", enableTranslator, translator);
 									value = reader["Icon"];
 									if (value != DBNull.Value)
 									{
@@ -152,7 +152,7 @@ namespace WeltaRia.Data
 											// QuestionName is translated only from schema 49 on.
 											// Older schemas keep the raw text.
 											if (schemaVersion >= DBSchemaVersions.ADD_49_0_QuestionName_Title)
-												record.QuestionName = Translate(record.QuestionName, TranslationTables.ProductTree, nodeID, "QuestionName", enableTranslator, translator);
+												record.QuestionName = Translate(record.QuestionName, TranslationTables.Tree, nodeID, "QuestionName", enableTranslator, translator);
 										}
 
 										// Info-link columns are read only inside the QuestionName
@@ -160,8 +160,8 @@ namespace WeltaRia.Data
 										// selected.
 										if (includeInfoLinks)
 										{
-											AddInfoLinks("Tree", record.QuestionInfoLink, reader, TranslationTables.ProductTree, nodeID, enableTranslator, translator);
-											AddInfoLinks("Tree", record.AnswerInfoLink, reader, "_Child", TranslationTables.ProductTree, nodeID, enableTranslator, translator);
+											AddInfoLinks("Tree", record.QuestionInfoLink, reader, TranslationTables.Tree, nodeID, enableTranslator, translator);
+											AddInfoLinks("Tree", record.AnswerInfoLink, reader, "_Child", TranslationTables.Tree, nodeID, enableTranslator, translator);
 										}
 									}
 									records.Add(record);
@@ -220,7 +220,7 @@ namespace WeltaRia.Data
 					// Anything other than Display hides the node, including inactive-until-date
 					// results.
 					if (productGroupHelper.GetObjectFilterType(productGroups, productGroupKey, 
-						client.ClientID, businessSegmentCode) != FilteringTypes.Display)
+						client.ClientID, businessSegmentCode, null) != FilteringTypes.Display)
 					continue;
 				}
 				filtered.Add(node);
@@ -568,7 +568,7 @@ namespace WeltaRia.Data
 					var seriesIDs = uniqueSeries.Select(windowSetSeries => new { seriesID = windowSetSeries.SeriesID });
                     foreach (var oSeriesNode in seriesIDs)
                     {
-                        dataLine.SetData(LinkedObjectsForProductGroups.CentralizedProductFilteringCatelogConfiguratorApp, seriesID: oSeriesNode.seriesID);
+                        dataLine.SetData(LinkedObjectsForProductGroups.CentralizedProductFilteringCatelogConfiguratorApp, null, null, oSeriesNode.seriesID, null);
                         result = cpfRuleSets.DetermineObjectRuleFilterType(dataLine);
                         if (result == FilteringTypes.Exclude || result == FilteringTypes.InactiveUntilDate)
                         {
@@ -591,7 +591,7 @@ namespace WeltaRia.Data
                 {
                     foreach (WindowSetSeries windowSetItem in allSeriesWindowSets)
                     {
-                        dataLine.SetData(LinkedObjectsForProductGroups.ProductTreeSeries, seriesID: windowSetItem.SeriesID, winSetID: windowSetItem.WindowSetID);
+                        dataLine.SetData(LinkedObjectsForProductGroups.ProductTreeSeries, null, null, windowSetItem.SeriesID, windowSetItem.WindowSetID);
                         result = cpfRuleSets.DetermineObjectRuleFilterType(dataLine);
                         if (result == FilteringTypes.Exclude || result == FilteringTypes.InactiveUntilDate)
                         {
@@ -670,12 +670,12 @@ namespace WeltaRia.Data
 							value = dr["DisplayName"];
 							if (value != DBNull.Value)
 							{
-								node.DisplayName = Translate(dr["DisplayName"].ToString(), TranslationTables.RetailProducts, node.ID.ToString(), "DisplayName", enableTranslator, translator);
+								node.DisplayName = Translate(dr["DisplayName"].ToString(), TranslationTables.RetailProductCategories, node.ID.ToString(), "DisplayName", enableTranslator, translator);
 							}
 							value = dr["ImageLocation"];
 							if (value != DBNull.Value)
 							{
-								node.ImageRelativePath = Translate(dr["ImageLocation"].ToString(), TranslationTables.RetailProducts, node.ID.ToString(), "ImageLocation", enableTranslator, translator);
+								node.ImageRelativePath = Translate(dr["ImageLocation"].ToString(), TranslationTables.RetailProductCategories, node.ID.ToString(), "ImageLocation", enableTranslator, translator);
 								// If the translated image path has no file under the images
 								// folder, the untranslated path is used instead. For example, a
 								// localized "fr/door.png" that was never deployed falls back to

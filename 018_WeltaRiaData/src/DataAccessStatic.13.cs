@@ -427,7 +427,7 @@ namespace WeltaRia.Data
                                 // This is a direct cast, so a null BackendName on the series row
                                 // throws.
                                 wtc.SeriesBackendName = (string)rdr["BackendName"];
-                                wtc.SeriesDisplayName = DataAccessStatic.Translate(rdr["DisplayName"].ToString(), TranslationTables.DLMetaData, string.Format("{0}_{1}", (int)TemplateTypes.Series, wtc.SeriesID), "DisplayName", dataAccess.EnableTranslator, dataAccess.Translator);
+                                wtc.SeriesDisplayName = DataAccessStatic.Translate(rdr["DisplayName"].ToString(), TranslationTables.Templates, string.Format("{0}_{1}", (int)TemplateTypes.Series, wtc.SeriesID), "DisplayName", dataAccess.EnableTranslator, dataAccess.Translator);
                                 // The extra columns are read only when the schema version includes
                                 // them; reading them on an older schema would fail on the missing
                                 // column.
@@ -442,22 +442,22 @@ namespace WeltaRia.Data
 
                                 break;
                             case TemplateTypes.ProductConfiguration:
-                                wtc.ProductConfigurationDisplayName = DataAccessStatic.Translate(rdr["DisplayName"].ToString(), TranslationTables.DLMetaData, string.Format("{0}_{1}", (int)TemplateTypes.ProductConfiguration, (int)wtc.ProductConfiguration), "DisplayName", dataAccess.EnableTranslator, dataAccess.Translator);
+                                wtc.ProductConfigurationDisplayName = DataAccessStatic.Translate(rdr["DisplayName"].ToString(), TranslationTables.Templates, string.Format("{0}_{1}", (int)TemplateTypes.ProductConfiguration, (int)wtc.ProductConfiguration), "DisplayName", dataAccess.EnableTranslator, dataAccess.Translator);
                                 break;
                             case TemplateTypes.Product:
                                 if (id == (int)wtc.ProductType)
                                 {
-                                    wtc.ProductTypeDisplayName = DataAccessStatic.Translate(rdr["DisplayName"].ToString(), TranslationTables.DLMetaData, string.Format("{0}_{1}", (int)TemplateTypes.Product, (int)wtc.ProductType), "DisplayName", dataAccess.EnableTranslator, dataAccess.Translator);
+                                    wtc.ProductTypeDisplayName = DataAccessStatic.Translate(rdr["DisplayName"].ToString(), TranslationTables.Templates, string.Format("{0}_{1}", (int)TemplateTypes.Product, (int)wtc.ProductType), "DisplayName", dataAccess.EnableTranslator, dataAccess.Translator);
                                 }
                                 if (id == (int)wtc.BaseProductType)
                                 {
-                                    wtc.BaseProductTypeDisplayName = DataAccessStatic.Translate(rdr["DisplayName"].ToString(), TranslationTables.DLMetaData, string.Format("{0}_{1}", (int)TemplateTypes.Product, (int)wtc.BaseProductType), "DisplayName", dataAccess.EnableTranslator, dataAccess.Translator);
+                                    wtc.BaseProductTypeDisplayName = DataAccessStatic.Translate(rdr["DisplayName"].ToString(), TranslationTables.Templates, string.Format("{0}_{1}", (int)TemplateTypes.Product, (int)wtc.BaseProductType), "DisplayName", dataAccess.EnableTranslator, dataAccess.Translator);
                                 }
                                 break;
                             case TemplateTypes.Shape:
                                 wtc.ShapeDisplayName = DataAccessStatic.Translate(
                                     rdr["DisplayName"].ToString(),
-                                    TranslationTables.DLMetaData,
+                                    TranslationTables.Templates,
                                     $"{(int)TemplateTypes.Shape}_{(int)wtc.Shape}",
                                     "DisplayName",
                                     dataAccess.EnableTranslator,

@@ -49,8 +49,8 @@ namespace WeltaRia.Data
                     dataAccess.Cache,
                     dataAccess.CacheSettings,
                     DataAccessCacheTimeToLiveSettings.CacheTypes.BomTemplates,
-                    cacheKey: cacheKey,
-                    lookupProvider: () =>
+                    key: cacheKey,
+                    acquireData: () =>
                     {
                         var directComponents = new List<WeltaRia.BillOfMaterials.BomTemplateAssignment>();
                         var assemblyComponents = new Dictionary<int, List<WeltaRia.BillOfMaterials.BomTemplateAssignment>>();
@@ -224,11 +224,11 @@ namespace WeltaRia.Data
                cache,
                cacheSettings,
                DataAccessCacheTimeToLiveSettings.CacheTypes.PKClientGroupingIds,
-               cacheKey: "PKClientGroupingIds" + KeySeparator + 
+               key: "PKClientGroupingIds" + KeySeparator + 
                     client.ClientID.ToString() + KeySeparator +
                     client.IntegrationID + KeySeparator +
                     client.IntegrationID2,
-                    lookupProvider: () => GetClientGroupingIdsImplementation(connection, providerType, client, schemaVersion));
+                    acquireData: () => GetClientGroupingIdsImplementation(connection, providerType, client, schemaVersion));
          
         }
          
@@ -503,7 +503,7 @@ namespace WeltaRia.Data
                 // filter type is None or ManualSelection, even if a product group matched.
                 if (IsGrilleApp && (GrilleFilterType == FilteringTypes.None || GrilleFilterType == FilteringTypes.ManualSelection) && bCPFApplyForTID)
                 {
-                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.UnBorderedTemplateQ,new Guid?( OneQuestion.QuestionID));
+                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.UnBorderedTemplateQ,new Guid?( OneQuestion.QuestionID), null, null, null);
                     ftResult = cpfRuleSet.DetermineObjectRuleFilterType(oProductGroupKey);
                 }
 
@@ -531,7 +531,7 @@ namespace WeltaRia.Data
                     if (IsGrilleApp && (OneQuestion.FilterType == FilteringTypes.None || OneQuestion.FilterType == FilteringTypes.ManualSelection)
                         && bCPFApplyForTIDAnswer)
                     {
-                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.UnBorderedTemplateQA, new Guid?(OneQuestion.QuestionID), new Guid?(OneAnswer.ID));
+                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.UnBorderedTemplateQA, new Guid?(OneQuestion.QuestionID), new Guid?(OneAnswer.ID), null, null);
                         ftResult = cpfRuleSet.DetermineObjectRuleFilterType(oProductGroupKey);
                     }
 
@@ -544,11 +544,11 @@ namespace WeltaRia.Data
         internal static FilteringTypes GetObjectFilterType(IInternalDataAccess dataAccess, ProductGroupKey productGroupKey, ProductGroupInterface filterObject)
         {
             return dataAccess.ProductGroupHelper.GetObjectFilterType(
-                    productGroupCollection: dataAccess.ProductGroups,
-                    productGroupKey: productGroupKey,
-                    clientID: dataAccess.ClientID,
-                    businessSegmentCode: dataAccess.BusinessSegmentCode,
-                    filterObject: filterObject);
+                    dataAccess.ProductGroups,
+                    productGroupKey,
+                    dataAccess.ClientID,
+                    dataAccess.BusinessSegmentCode,
+                    filterObject);
         }
 
         /// <summary>
@@ -626,7 +626,7 @@ namespace WeltaRia.Data
             // keeps its default.
             if (readHoverText && DataAccess.CurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_87)
             {
-                grilleApp.HoverText = Translate(DataReader["HoverText"].ToString(), TranslationTables.GrilleAppHover, GAI.ToString(), "Text", DataAccess.EnableTranslator, DataAccess.Translator).Trim();
+                grilleApp.HoverText = Translate(DataReader["HoverText"].ToString(), TranslationTables.GrilleAppAnswerHoverData, GAI.ToString(), "Text", DataAccess.EnableTranslator, DataAccess.Translator).Trim();
             }
             return grilleApp;
         }

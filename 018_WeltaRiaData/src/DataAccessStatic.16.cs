@@ -592,7 +592,7 @@ namespace WeltaRia.Data
 						{
 							objLayoutQuestion.PreferredAnswer = curPreference.AnswerName;
 							objLayoutQuestion.PreferredAnswerValue = curPreference.AnswerValue;
-							bool prefExists = objLayoutQuestion.GetPreferredAnswer(ref PreferredAnswer, ref PreferredStringValue, ref PreferredFloatValue);
+							bool prefExists = objLayoutQuestion.GetPreferredAnswer(out PreferredAnswer, out PreferredStringValue, out PreferredFloatValue);
 							if (prefExists)
 							{
 								switch (objLayoutQuestion.QuestionType)
@@ -636,7 +636,7 @@ namespace WeltaRia.Data
 							{
 								objLayoutQuestion.PreferredAnswer = curPreference.AnswerName;
 								objLayoutQuestion.PreferredAnswerValue = curPreference.AnswerValue;
-								bool prefExists = objLayoutQuestion.GetPreferredAnswer(ref SetPreferredAnswer, ref SetPreferredStringValue, ref SetPreferredFloatValue);
+								bool prefExists = objLayoutQuestion.GetPreferredAnswer(out SetPreferredAnswer, out SetPreferredStringValue, out SetPreferredFloatValue);
 								if (prefExists)
 								{
 									switch (objLayoutQuestion.QuestionType)
@@ -731,7 +731,7 @@ namespace WeltaRia.Data
 									{
 										objQuestion.PreferredAnswer = curPreference.AnswerName;
 										objQuestion.PreferredAnswerValue = curPreference.AnswerValue;
-										bool prefExists = objQuestion.GetPreferredAnswer(ref PreferredAnswer, ref PreferredStringValue, ref PreferredFloatValue);
+										bool prefExists = objQuestion.GetPreferredAnswer(out PreferredAnswer, out PreferredStringValue, out PreferredFloatValue);
 										if (!prefExists)
 										{
 											break;

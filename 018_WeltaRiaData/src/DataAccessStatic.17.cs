@@ -506,7 +506,7 @@ namespace WeltaRia.Data
                                 {
                                     convert = Translate(
                                         convert
-                                        , TranslationTables.ConfiguratorSetting
+                                        , TranslationTables.ConfiguratorSettings
                                         , reader["ID"].ToString()
                                         , "Value"
                                         , EnableTranslator

@@ -751,7 +751,7 @@ namespace WeltaRia.Data
 							// must equal the enum values.
 							TipToTipTypes callSizeGridHeader = (TipToTipTypes)callSizeGridHeaderID;
 							string displayText = reader[1].ToString();
-                            displayText = Translate(displayText, TranslationTables.C_CallSizeGridHeaders_DisplayText, callSizeGridHeaderID.ToString(), "DisplayText", enableTranslator, translator);
+                            displayText = Translate(displayText, TranslationTables.CallSizeGridHeaders, callSizeGridHeaderID.ToString(), "DisplayText", enableTranslator, translator);
 							headerDisplayByTipToTipType.Add(callSizeGridHeader, displayText);
 						}
 					}

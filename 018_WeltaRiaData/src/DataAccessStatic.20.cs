@@ -346,7 +346,7 @@ namespace WeltaRia.Data
                         int awardType = Convert.ToInt32(reader["AwardType"]);
                         int awardId = Convert.ToInt32(reader["AwardId"]);
                         // translate
-                        awardName = Translate(awardName, TranslationTables.Awards, awardId.ToString(),"AwardName", enableTranslator, translator);
+                        awardName = Translate(awardName, TranslationTables.StandardSizeRecAwards, awardId.ToString(),"AwardName", enableTranslator, translator);
                         // The image path is a plain string concatenation, so imageBasePath must
                         // already end with any separator FilePath needs.
                         lstAwards.Add(new WeltaRia.StandardSizeRecommendationAward(awardName, imageBasePath + filePath, awardType));

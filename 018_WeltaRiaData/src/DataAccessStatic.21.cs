@@ -41,11 +41,11 @@ namespace WeltaRia.Data
                 // use ANSI, so the parameter type must follow the column type.
                 if ((int)schemaVersion >= (int)DBSchemaVersions.Version102_20200601)
                 {
-                    LocalDataAccess.DBFactory.AddParameterUnicodeString(command, "@BackendName", backendName, 50, true);
+                    ZALDETIA.LocalDataAccess.DBFactory.AddParameterUnicodeString(command, "@BackendName", backendName, 50, true);
                 }
                 else
                 {
-                    LocalDataAccess.DBFactory.AddParameterAnsiString(command, "@BackendName", backendName, 50, true);
+                    ZALDETIA.LocalDataAccess.DBFactory.AddParameterAnsiString(command, "@BackendName", backendName, 50, true);
                 }
 
                 command.CommandText = "select ID, DisplayName, PresetListID from DoorModels where BackendName = @BackendName";
@@ -80,7 +80,7 @@ namespace WeltaRia.Data
 
                 using (IDbCommand command = connection.CreateCommand())
                 {
-                    LocalDataAccess.DBFactory.AddParameterInt32(command, "@PresetListID", presetListID);
+                    ZALDETIA.LocalDataAccess.DBFactory.AddParameterInt32(command, "@PresetListID", presetListID);
 
                     command.CommandText = @"
 select p.ID, p.SortOrder, p.IsCommonQuestion, su.DelimitedPath
@@ -121,7 +121,7 @@ where p.PresetListID = @PresetListID
 
                 using (IDbCommand command = connection.CreateCommand())
                 {
-                    LocalDataAccess.DBFactory.AddParameterInt32(command, "@DoorModelID", result.ID);
+                    ZALDETIA.LocalDataAccess.DBFactory.AddParameterInt32(command, "@DoorModelID", result.ID);
 
                     command.CommandText = @"
 select r.PresetID, r.RangeDimension

@@ -86,7 +86,7 @@ namespace WeltaRia.Data
   
                 // The locale part keeps translated keyword lists for different cultures in
                 // separate cache entries.
-                var key = string.Join(KeySeparator, "Keywords",  productListId, GetLocaleCacheKey(enableTranslator));
+                var key = string.Join(KeySeparator, "Keywords",  productListId, GetLocaleCacheKey(enableTranslator, null));
 
                 return RunCachedLookup(
                     cache,

@@ -105,7 +105,7 @@ namespace WeltaRia.Data
 
                         // The translated name is used for display. The fallback below copies it
                         // when BackendName is null.
-                        oMullOption.DisplayName = Translate(oResults["DisplayName"].ToString(), TranslationTables.ExtensibleMullOptions,oMullOption.MullID.ToString(),"DisplayName", EnableTranslator, Translator);
+                        oMullOption.DisplayName = Translate(oResults["DisplayName"].ToString(), TranslationTables.Mulls,oMullOption.MullID.ToString(),"DisplayName", EnableTranslator, Translator);
 
                         if (oResults["BackendName"] != DBNull.Value)
                             oMullOption.BackendName = oResults["BackendName"].ToString();
@@ -167,7 +167,7 @@ namespace WeltaRia.Data
                                 oMullOption.HelpImage = Convert.ToString(oResults["HelpImage"]);
 
                             if (oResults["HelpDescription"] != DBNull.Value)
-                                oMullOption.HelpDescription = Translate(oResults["HelpDescription"].ToString(), TranslationTables.ExtensibleMullOptions, intMullID.ToString(), "HelpDescription", EnableTranslator, Translator);
+                                oMullOption.HelpDescription = Translate(oResults["HelpDescription"].ToString(), TranslationTables.Mulls, intMullID.ToString(), "HelpDescription", EnableTranslator, Translator);
                         }
 
                         lstMullOptions.Add(oMullOption);
@@ -248,7 +248,7 @@ namespace WeltaRia.Data
                             if (oResults["Visible"] != DBNull.Value)
                                 oMQ.Visible = Convert.ToBoolean(oResults["Visible"]);
 
-                            oMQ.DisplayName = Translate(oResults["DisplayName"].ToString(),TranslationTables.ExtensibleMullQuestions,oMQ.IntQuestionID.ToString(),"DisplayName", EnableTranslator, Translator);
+                            oMQ.DisplayName = Translate(oResults["DisplayName"].ToString(),TranslationTables.MullQuestions,oMQ.IntQuestionID.ToString(),"DisplayName", EnableTranslator, Translator);
 
                             if (oResults["BackendName"] != DBNull.Value)
                                 oMQ.BackendName = oResults["BackendName"].ToString();
@@ -417,7 +417,7 @@ namespace WeltaRia.Data
                                         oMA.Visible = Convert.ToBoolean(oTest);
                                     
                                     string sDisplayName = oResults[index++].ToString();
-                                    oMA.DisplayName = Translate(sDisplayName, TranslationTables.ExtensibleMullAnswers, oMA.IntID.ToString(), "DisplayName", EnableTranslator, Translator);
+                                    oMA.DisplayName = Translate(sDisplayName, TranslationTables.MullAnswers, oMA.IntID.ToString(), "DisplayName", EnableTranslator, Translator);
 
                                     oTest = oResults[index++];
                                     oMA.BackendName = (oTest == DBNull.Value) ? sDisplayName : Convert.ToString(oTest);
@@ -427,7 +427,7 @@ namespace WeltaRia.Data
                                     // assigned only when the result is non-null, so the answer's
                                     // own default value is kept otherwise.
                                     string sStringValue = (oTest == DBNull.Value) ? null : oTest.ToString();
-                                    sStringValue = Translate(sStringValue, TranslationTables.ExtensibleMullAnswers, oMA.IntID.ToString(), "StringValue", EnableTranslator, Translator);
+                                    sStringValue = Translate(sStringValue, TranslationTables.MullAnswers, oMA.IntID.ToString(), "StringValue", EnableTranslator, Translator);
                                     if (sStringValue != null) 
                                         oMA.StringValue = sStringValue;
 
@@ -445,7 +445,7 @@ namespace WeltaRia.Data
 
                                     oTest = oResults[index++];
                                     if (oTest != DBNull.Value)
-                                        oMA.HelpDescription = Translate(oTest.ToString(), TranslationTables.ExtensibleMullAnswers, intAnswerID.ToString(), "HelpDescription", EnableTranslator, Translator);
+                                        oMA.HelpDescription = Translate(oTest.ToString(), TranslationTables.MullAnswers, intAnswerID.ToString(), "HelpDescription", EnableTranslator, Translator);
 
                                     oTest = oResults[index++];
                                     if (oTest != DBNull.Value)

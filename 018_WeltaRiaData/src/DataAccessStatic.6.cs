@@ -8,6 +8,7 @@ using System.Reflection;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.ProductGroups;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
+using ModuleSchema = WeltaRia.DBSchemaVersions;
 namespace WeltaRia.Data
 {
     internal partial class DataAccessStatic

@@ -108,7 +108,7 @@ namespace WeltaRia.Data
                         question.QuestionID = new Guid(((IDataRecord) rdr)["QuestionID"].ToString());
                         question.QuestionType = (QuestionTypes) Convert.ToInt32(((IDataRecord) rdr)["QuestionType"]);
                         question.UOMConversion = Convert.ToBoolean(Convert.ToInt32(((IDataRecord) rdr)["uomConversion"]));
-                        question.DisplayName = Translate(((IDataRecord) rdr)["DisplayName"].ToString(), TranslationTables.Question, question.QuestionID.ToString(), "DisplayName", DataAccess.EnableTranslator, DataAccess.Translator);
+                        question.DisplayName = Translate(((IDataRecord) rdr)["DisplayName"].ToString(), TranslationTables.Questions, question.QuestionID.ToString(), "DisplayName", DataAccess.EnableTranslator, DataAccess.Translator);
 
                         FilteringTypes ftQ_Gptq = FilteringTypes.Filtered_NotExist;
                         question.ActiveProductGroup = null; //not needed to note which group was used to define the filter type
@@ -202,12 +202,12 @@ namespace WeltaRia.Data
                                 {
                                     // From Version_98 onward the link and icon texts go through
                                     // the translator. Older schemas use the raw column values.
-                                    question.InfoLinkIconURL = Translate((string)((IDataRecord)rdr)["InfoLinkIconURL"], TranslationTables.Question, question.QuestionID.ToString(), "InfoLinkIconURL", DataAccess.EnableTranslator, DataAccess.Translator);
+                                    question.InfoLinkIconURL = Translate((string)((IDataRecord)rdr)["InfoLinkIconURL"], TranslationTables.Questions, question.QuestionID.ToString(), "InfoLinkIconURL", DataAccess.EnableTranslator, DataAccess.Translator);
                                 }
 
                                 if (((IDataRecord)rdr)["InfoLinkURL"] != DBNull.Value)
                                 {
-                                    question.InfoLinkURL = Translate((string)((IDataRecord)rdr)["InfoLinkURL"], TranslationTables.Question, question.QuestionID.ToString(), "InfoLinkURL", DataAccess.EnableTranslator, DataAccess.Translator);
+                                    question.InfoLinkURL = Translate((string)((IDataRecord)rdr)["InfoLinkURL"], TranslationTables.Questions, question.QuestionID.ToString(), "InfoLinkURL", DataAccess.EnableTranslator, DataAccess.Translator);
                                 }
                             }
                             else
@@ -234,7 +234,7 @@ namespace WeltaRia.Data
                             // MarketingText already held.
                             if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.Version_94)
                             {
-                                question.MarketingText = Translate(question.MarketingText, TranslationTables.Question, question.QuestionID.ToString(), "InfoLinkToolTipMessage", DataAccess.EnableTranslator, DataAccess.Translator);
+                                question.MarketingText = Translate(question.MarketingText, TranslationTables.Questions, question.QuestionID.ToString(), "InfoLinkToolTipMessage", DataAccess.EnableTranslator, DataAccess.Translator);
                             }
                         }
 
@@ -408,7 +408,7 @@ namespace WeltaRia.Data
 
                             Answer answer = new Answer();
                             answer.ID = new Guid(((IDataRecord)rdr)["AnswerID"].ToString());
-                            answer.DisplayName = Translate(((IDataRecord)rdr)["DisplayName"].ToString(), TranslationTables.Answer, answer.ID.ToString(), "DisplayName", DataAccess.EnableTranslator, DataAccess.Translator);
+                            answer.DisplayName = Translate(((IDataRecord)rdr)["DisplayName"].ToString(), TranslationTables.Answers, answer.ID.ToString(), "DisplayName", DataAccess.EnableTranslator, DataAccess.Translator);
                             if (((IDataRecord)rdr)["HelpImage"] != DBNull.Value)
                             {
                                 answer.HelpImage = ((IDataRecord)rdr)["HelpImage"].ToString().Trim();
@@ -417,7 +417,7 @@ namespace WeltaRia.Data
                                 currentQuestion.HasHelp = !string.IsNullOrEmpty(answer.HelpImage);
                             }
                             if (((IDataRecord)rdr)["HelpDescription"] != DBNull.Value)
-                                answer.HelpDescription = Translate(((IDataRecord)rdr)["HelpDescription"].ToString(), TranslationTables.Answer, answer.ID.ToString(), "HelpDescription", DataAccess.EnableTranslator, DataAccess.Translator).Trim();
+                                answer.HelpDescription = Translate(((IDataRecord)rdr)["HelpDescription"].ToString(), TranslationTables.Answers, answer.ID.ToString(), "HelpDescription", DataAccess.EnableTranslator, DataAccess.Translator).Trim();
 
                             // When BackendName is null the untranslated DisplayName column is used
                             // instead of the translated display name.
@@ -451,7 +451,7 @@ namespace WeltaRia.Data
                             // A null StringValue is passed to Translate as null, and the answer's
                             // StringValue is only assigned when a non-null result comes back.
                             string sValue = (((IDataRecord)rdr)["StringValue"] != DBNull.Value ? ((IDataRecord)rdr)["StringValue"].ToString() : null);
-                            sValue = Translate(sValue, TranslationTables.Answer, answer.ID.ToString(), "StringValue", DataAccess.EnableTranslator, DataAccess.Translator);
+                            sValue = Translate(sValue, TranslationTables.Answers, answer.ID.ToString(), "StringValue", DataAccess.EnableTranslator, DataAccess.Translator);
                             if (sValue != null)
                             {
                                 answer.StringValue = sValue;
@@ -460,14 +460,14 @@ namespace WeltaRia.Data
                             //issue 5313 Question Hover Text work
                             if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.Version_88 && ((IDataRecord)rdr)["HoverText"] != DBNull.Value)
                             {
-                                answer.HoverText = Translate(((IDataRecord)rdr)["HoverText"].ToString(), TranslationTables.HoverText, answer.ID.ToString(), "Text", DataAccess.EnableTranslator, DataAccess.Translator);
+                                answer.HoverText = Translate(((IDataRecord)rdr)["HoverText"].ToString(), TranslationTables.AnswersHoverData, answer.ID.ToString(), "Text", DataAccess.EnableTranslator, DataAccess.Translator);
                             }
 
                             if (infoLinkUrlLiOrdinal >= 0 && ((IDataRecord)rdr)["InfoLinkURL"] != DBNull.Value)
                             {
                                 if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.Version_98)
                                 {
-                                    answer.InfoLinkURL = Translate(((IDataRecord)rdr)["InfoLinkURL"].ToString(), TranslationTables.Answer,
+                                    answer.InfoLinkURL = Translate(((IDataRecord)rdr)["InfoLinkURL"].ToString(), TranslationTables.Answers,
                                         answer.ID.ToString(), "InfoLinkURL", DataAccess.EnableTranslator, DataAccess.Translator);
                                 }
                                 else
@@ -482,13 +482,13 @@ namespace WeltaRia.Data
                                 {
                                     if (((IDataRecord)rdr)["InfoLinkIconURL"] != DBNull.Value)
                                     {
-                                        answer.InfoLinkIconURL = Translate(((IDataRecord)rdr)["InfoLinkIconURL"].ToString(), TranslationTables.Answer,
+                                        answer.InfoLinkIconURL = Translate(((IDataRecord)rdr)["InfoLinkIconURL"].ToString(), TranslationTables.Answers,
                                             answer.ID.ToString(), "InfoLinkIconURL", DataAccess.EnableTranslator, DataAccess.Translator);
                                     }
 
                                     if (((IDataRecord)rdr)["InfoLinkToolTipMessage"] != DBNull.Value)
                                     {
-                                        answer.InfoLinkToolTipMessage = Translate(((IDataRecord)rdr)["InfoLinkToolTipMessage"].ToString(), TranslationTables.Answer,
+                                        answer.InfoLinkToolTipMessage = Translate(((IDataRecord)rdr)["InfoLinkToolTipMessage"].ToString(), TranslationTables.Answers,
                                             answer.ID.ToString(), "InfoLinkToolTipMessage", DataAccess.EnableTranslator, DataAccess.Translator);
                                     }
                                 }

@@ -114,11 +114,11 @@ namespace WeltaRia.Data
 						// Columns added in later schema versions are read only when
 						// CurrentSchemaVersion is high enough; reading them from an older database
 						// would throw because the column does not exist.
-						if (DataAccess.CurrentSchemaVersion >= 3)
+						if ((int)DataAccess.CurrentSchemaVersion >= 3)
 							if (Reader["IncludeInAttributeDisplay"] != System.DBNull.Value)
 								Question.IncludeInAttributeDisplay = System.Convert.ToBoolean(System.Convert.ToInt32(Reader["IncludeInAttributeDisplay"]));
 
-						if (DataAccess.CurrentSchemaVersion >= 33)
+						if ((int)DataAccess.CurrentSchemaVersion >= 33)
 						{
 							if (Reader["ConsistencyCheck"] != System.DBNull.Value) {Question.CheckConsistency = System.Convert.ToBoolean(System.Convert.ToInt32(Reader["ConsistencyCheck"]));}
 							if (Reader["ConsistencyCheckLockedForExternal"] != System.DBNull.Value){Question.InconsistencyCheckLocked = System.Convert.ToBoolean(System.Convert.ToInt32(Reader["ConsistencyCheckLockedForExternal"]));}
@@ -144,14 +144,14 @@ namespace WeltaRia.Data
 						{
 						}
 
-						if (DataAccess.CurrentSchemaVersion >= 66 && Reader["AllowDrawingPreview"] != System.DBNull.Value)
+						if ((int)DataAccess.CurrentSchemaVersion >= 66 && Reader["AllowDrawingPreview"] != System.DBNull.Value)
 						{
 							Question.AllowDrawingPreview = System.Convert.ToBoolean(Reader["AllowDrawingPreview"]);
 						}
 
 						// The tooltip text is translated even when the column is null, so an empty
 						// string is passed to Translate in that case.
-						if (DataAccess.CurrentSchemaVersion >= 94)
+						if ((int)DataAccess.CurrentSchemaVersion >= 94)
 						{
 							System.Object result = Reader["InfoLinkToolTipMessage"];
 							string text = string.Empty;

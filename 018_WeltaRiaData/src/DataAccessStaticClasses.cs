@@ -661,7 +661,7 @@ namespace WeltaRia.Data
             return ruleList;
         }
 
-        internal static NomenclatureSearchResultList RunNomenclatureSearch(IDbConnection connection, bool remote, DataProviderType? providerType, int versionID, QAPairList questionCriteria, bool countOnly, out int matchCount, ClientInfo client, clsUser user, WebConfiguratorContext currentContext, DBSchemaVersions dbSchema, ref HashSet<int> lFilteredWindowsCache, CentralizedProductFiltering.CentralizedProductFilterRuleSet crpfRules, bool EnableTranslator, Translator Translator, FENMEROObjectCache cache, DataAccessCacheTimeToLiveSettings cacheSettings)
+        internal static NomenclatureSearchResultList RunNomenclatureSearch(IDbConnection connection, bool remote, DataProviderType? providerType, int versionID, QAPairList questionCriteria, bool countOnly, out int matchCount, ClientInfo client, clsUser user, WebConfiguratorContext currentContext, DBSchemaVersions dbSchema, ref HashSet<int> lFilteredWindowsCache, CommonLibrary.CentralizedProductFiltering.CentralizedProductFilterRuleSet crpfRules, bool EnableTranslator, Translator Translator, FENMEROObjectCache cache, DataAccessCacheTimeToLiveSettings cacheSettings)
         {
             // The filtered window set IDs are computed once and then handed back through the ref
             // parameter, so later searches with the same set can reuse them.
@@ -739,8 +739,8 @@ namespace WeltaRia.Data
                                 searchResults.Add(new NomenclatureSearchResult()
                                 {
                                     WindowSetID = WindowSetID,
-                                    WindowSetName = Translate(rs.GetString(1), TranslationTables.Name, WindowSetID.ToString(),"Name", EnableTranslator, Translator),
-                                    Description = rs.IsDBNull(2) ? null : Translate(rs.GetString(2), TranslationTables.NomenclatureProductDescription,string.Format("{0}_{1}",versionID,WindowSetID), "ProductDescription", EnableTranslator, Translator),
+                                    WindowSetName = Translate(rs.GetString(1), TranslationTables.WindowSets, WindowSetID.ToString(),"Name", EnableTranslator, Translator),
+                                    Description = rs.IsDBNull(2) ? null : Translate(rs.GetString(2), TranslationTables.NomenclatureVersionsToWindowSets,string.Format("{0}_{1}",versionID,WindowSetID), "ProductDescription", EnableTranslator, Translator),
                                 });
 
                             }

@@ -215,9 +215,9 @@ namespace WeltaRia.Data
                 {
                     if (TerminalServer.IsTerminalSession())
                     {
-                        // In a terminal session the disk cache is used only when the shared
-                        // database access flags include Read.
-                        if ((this.m_oAppConfig.SharedDatabasesForTerminalServices & FileAccessTypes.Read) == FileAccessTypes.Read)
+                        // In a terminal session the disk cache (in the PK database folder) is
+                        // used only when the PK databases are shared.
+                        if ((this.m_oAppConfig.SharedDatabasesForTerminalServices & SharedDatabasesForTerminalServices.PK) == SharedDatabasesForTerminalServices.PK)
                         {
                             bUseFileCache = true;
                         }
@@ -730,7 +730,7 @@ namespace WeltaRia.Data
                                 {
                                     o_DimensionGroup.DisplayName = DataAccessStatic.Translate(
                                         da["DisplayName"].ToString(),
-                                        TranslationTables.DimensionGroup,
+                                        TranslationTables.WindowDimensionGroups,
                                         o_DimensionGroup.GroupID.ToString(),
                                         "DisplayName",
                                         m_bEnableTranslator,
@@ -801,7 +801,7 @@ namespace WeltaRia.Data
                                 if (da["DisplayName"] != DBNull.Value)
                                 {
                                     g.DisplayName = DataAccessStatic.Translate(Convert.ToString(da["DisplayName"]),
-                                                                               TranslationTables.WrappingQAGroup,
+                                                                               TranslationTables.WrappingQAGroups,
                                                                                g.GroupID.ToString(),
                                                                                "DisplayName",
                                                                                this.m_bEnableTranslator, m_oTranslator);

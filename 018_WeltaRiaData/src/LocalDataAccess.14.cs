@@ -326,10 +326,10 @@ namespace WeltaRia.Data
         // win app doesn't seem to fully use IAppDataAccess
         public IAppDataAccess Clone(WeltaRia.ParadigmPlusAppConfig appConfig)
         {
-            IStockUnitDataAccess p_oStockUnitDataAccess = null;
+            ZALDETIA.StockUnitDataAccess.IStockUnitDataAccess p_oStockUnitDataAccess = null;
             if (this.StockUnitDataAccess != null)
             {
-                p_oStockUnitDataAccess = this.StockUnitDataAccess.Clone();
+                p_oStockUnitDataAccess = this.StockUnitDataAccess.Clone(null);
             }
 
             LocalDataAccess newDataAccess = this.ConstructDataAccess();
@@ -626,7 +626,7 @@ namespace WeltaRia.Data
         /// </summary>
         public void LoadTranslationsData()
         {
-            DataAccessStatic.LoadPriceModsTranslations(this.pplusConn);
+            DataAccessStatic.LoadPriceModsTranslations(this.pplusConn, false);
         }
 
         public bool DetermineCPRFForWindowsetOrSeries(int? iWindowSet, int? iSeriesID)
@@ -663,7 +663,7 @@ namespace WeltaRia.Data
             {
                 return null;
             }
-            return WeltaRia.Data.DataAccessStatic.LoadLook(layoutAnswerID, this.pplusConn, this.GetLibrary());
+            return WeltaRia.Data.DataAccessStatic.LoadLook(layoutAnswerID, this.pplusConn, DataAccessStatic.GetLibrary(this));
         }
 
         public List<IStandardSizeRecommendationAward> LoadAwards()

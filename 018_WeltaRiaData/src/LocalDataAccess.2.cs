@@ -592,7 +592,7 @@ namespace WeltaRia.Data
                 {
                     while (dr.Read())
                     {
-                        Dimension d = LoadDimensionReader(dr, TranslationTables.WindowDimension, true);
+                        Dimension d = LoadDimensionReader(dr, TranslationTables.WindowDimensions, true);
                         // The flag is true only when the stored value equals 1.
                         d.DefinesStandard = Convert.ToInt32(dr["DefinesStandard"]) == 1;
                         dimensions.Add(d);
@@ -601,7 +601,7 @@ namespace WeltaRia.Data
             }
 
             // Make sure the WSP's for the current version are loaded.
-            DataAccessStatic.LoadDimensionAnswers(window.WID, dimensions, TranslationTables.WindowDimensionAnswer, false, pplusConn,
+            DataAccessStatic.LoadDimensionAnswers(window.WID, dimensions, TranslationTables.WindowDimensionAnswers, false, pplusConn,
                 m_eCurrentSchemaVersion, m_bEnableTranslator, m_oTranslator);
 
             // The dimension list is assigned only after its answers are loaded, so the window
@@ -625,12 +625,12 @@ namespace WeltaRia.Data
                 using (DbDataReader dr = tcommand.ExecuteReader())
                 {
                     while (dr.Read())
-                        dimensions.Add(LoadDimensionReader(dr, TranslationTables.Dimension, false));
+                        dimensions.Add(LoadDimensionReader(dr, TranslationTables.Dimensions, false));
                 }
             }
 
             // Make sure the WSP's for the current version are loaded.
-            DataAccessStatic.LoadDimensionAnswers(WSID, dimensions, TranslationTables.DimensionAnswer, false, pplusConn, m_eCurrentSchemaVersion,
+            DataAccessStatic.LoadDimensionAnswers(WSID, dimensions, TranslationTables.DimensionAnswers, false, pplusConn, m_eCurrentSchemaVersion,
                 m_bEnableTranslator, m_oTranslator);
             return dimensions;
         }
@@ -649,12 +649,12 @@ namespace WeltaRia.Data
                 using (DbDataReader dr = tcommand.ExecuteReader())
                 {
                     while (dr.Read())
-                        dimensions.Add(LoadDimensionReader(dr, TranslationTables.WindowGroupDimension, false));
+                        dimensions.Add(LoadDimensionReader(dr, TranslationTables.WindowGroupDimensions, false));
                 }
             }
 
             // Make sure the WSP's for the current version are loaded.
-            DataAccessStatic.LoadDimensionAnswers(1, dimensions, TranslationTables.WindowGroupDimensionAnswer, false, pplusConn, m_eCurrentSchemaVersion,
+            DataAccessStatic.LoadDimensionAnswers(1, dimensions, TranslationTables.WindowGroupDimensionAnswers, false, pplusConn, m_eCurrentSchemaVersion,
                 m_bEnableTranslator, m_oTranslator);
             return dimensions;
         }

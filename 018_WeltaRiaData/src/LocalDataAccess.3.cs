@@ -164,8 +164,8 @@ namespace WeltaRia.Data
                                 DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.LocalDLL, WSID.ToString(), false, oWS, m_oAppConfig, CreatingPKCache, m_iCurrentBrandID, m_oPKDataCache.PKCacheUsedExclusions);
                             }
 
-                            oWS.DisplayName = DataAccessStatic.Translate(cDispName, TranslationTables.ECAT_WindowSet, oWS.WSID.ToString(), "DispName", m_bEnableTranslator, m_oTranslator);
-                            oWS.Name = DataAccessStatic.Translate(cName, TranslationTables.ECAT_WindowSet, oWS.WSID.ToString(), "Name", m_bEnableTranslator, m_oTranslator);
+                            oWS.DisplayName = DataAccessStatic.Translate(cDispName, TranslationTables.WindowSets, oWS.WSID.ToString(), "DispName", m_bEnableTranslator, m_oTranslator);
+                            oWS.Name = DataAccessStatic.Translate(cName, TranslationTables.WindowSets, oWS.WSID.ToString(), "Name", m_bEnableTranslator, m_oTranslator);
                             oWS.TreeID = iTreeID;
 
                             if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_6)
@@ -298,7 +298,7 @@ namespace WeltaRia.Data
                     // Errors while starting the wrap are rethrown unless the PK error handler
                     // reports them as handled.
                     try { oWS.InitializeWrap(); }
-                    catch (Exception oEx) { if (!PKError.clsPKError.HandleError(oEx)) { throw; } }
+                    catch (Exception oEx) { if (!ZALDETIA.PKError.clsPKError.HandleError(oEx)) { throw; } }
                 }
 
                 DataAccessTraceHelper.EndDebugTrace(m_oAppConfig);

@@ -170,7 +170,7 @@ namespace WeltaRia.Data
 								QG.ID = new System.Guid(DR["GroupID"].ToString());
 
 								QG.Name = DataAccessStatic.Translate(DR["GroupName"].ToString(),
-									TranslationTables.WrappingQuestionGroup, QG.ID.ToString(), @"GroupName",
+									TranslationTables.WrappingQuestionGroups, QG.ID.ToString(), @"GroupName",
 									m_bEnableTranslator, m_oTranslator);
 
 								// The raw, untranslated name is kept for the change check.
@@ -184,7 +184,7 @@ namespace WeltaRia.Data
 						
 								// Added Questions and Answers multiple localized documents links
 								if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_5_3)
-									DataAccessStatic.AddInfoLinks(@"WrappingQuestionGroups", QG, DR, TranslationTables.WrappingQuestionGroup, QG.ID.ToString(), m_bEnableTranslator, m_oTranslator);
+									DataAccessStatic.AddInfoLinks(@"WrappingQuestionGroups", QG, DR, TranslationTables.WrappingQuestionGroups, QG.ID.ToString(), m_bEnableTranslator, m_oTranslator);
 							}
 
 							// populate the individual question
@@ -198,7 +198,7 @@ namespace WeltaRia.Data
 						
 							// Touch Enabling, moved ToUpper to DisplayName for touch
 							oQuestion.DisplayName = DataAccessStatic.Translate(DR["DisplayName"].ToString(),
-								TranslationTables.WrappingQuestion, oQuestion.QuestionID.ToString(), @"DisplayName",
+								TranslationTables.WrappingQuestions, oQuestion.QuestionID.ToString(), @"DisplayName",
 								m_bEnableTranslator, m_oTranslator);
 
 							// Visible and DefaultVisible start out equal. Later rules may change
@@ -254,7 +254,7 @@ namespace WeltaRia.Data
 
 							// Added Questions and Answers multiple localized documents links
 							if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_5_3)
-								DataAccessStatic.AddInfoLinks(@"WrappingQuestions", oQuestion, DR, TranslationTables.WrappingQuestion, oQuestion.QuestionID.ToString(), m_bEnableTranslator, m_oTranslator);
+								DataAccessStatic.AddInfoLinks(@"WrappingQuestions", oQuestion, DR, TranslationTables.WrappingQuestions, oQuestion.QuestionID.ToString(), m_bEnableTranslator, m_oTranslator);
 
 							// Runs one answer query per question while the outer DataSet is
 							// already filled, so no reader is left open on the connection.
@@ -348,17 +348,17 @@ namespace WeltaRia.Data
 							// Touch Enabling, moved ToUpper to HelpDescription for touch
 							if (!DR.IsNull("HelpDescription"))
 								answer.HelpDescription = DataAccessStatic.Translate(DR["HelpDescription"].ToString(),
-									TranslationTables.WrappingAnswer, answer.ID.ToString(), @"HelpDescription",
+									TranslationTables.WrappingAnswers, answer.ID.ToString(), @"HelpDescription",
 									m_bEnableTranslator, m_oTranslator).Trim();	
 
 							// Touch Enabling, moved ToUpper to DisplayName for touch
 							answer.DisplayName = DataAccessStatic.Translate(DR["DisplayName"].ToString(),
-								TranslationTables.WrappingAnswer, answer.ID.ToString(), @"DisplayName",
+								TranslationTables.WrappingAnswers, answer.ID.ToString(), @"DisplayName",
 								m_bEnableTranslator, m_oTranslator);
 
 							// Added Questions and Answers multiple localized documents links
 							if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_5_3)
-								DataAccessStatic.AddInfoLinks(@"WrappingAnswers", answer, DR, TranslationTables.WrappingAnswer, answer.ID.ToString(), m_bEnableTranslator, m_oTranslator);
+								DataAccessStatic.AddInfoLinks(@"WrappingAnswers", answer, DR, TranslationTables.WrappingAnswers, answer.ID.ToString(), m_bEnableTranslator, m_oTranslator);
 
 							// BackendName falls back to the untranslated DisplayName, so matching
 							// by backend name does not depend on the language.
@@ -387,7 +387,7 @@ namespace WeltaRia.Data
 							string sStringValue = DR["StringValue"] != DBNull.Value ? DR["StringValue"].ToString() : null;
 							// A null StringValue passes through Translate. Only a non-null result
 							// replaces the answer's default StringValue.
-							sStringValue = DataAccessStatic.Translate(sStringValue, TranslationTables.WrappingAnswer, answer.ID.ToString(), @"StringValue", m_bEnableTranslator, m_oTranslator);
+							sStringValue = DataAccessStatic.Translate(sStringValue, TranslationTables.WrappingAnswers, answer.ID.ToString(), @"StringValue", m_bEnableTranslator, m_oTranslator);
 							if (sStringValue != null)
 								answer.StringValue = sStringValue;
 
@@ -397,7 +397,7 @@ namespace WeltaRia.Data
 
 							// Added HoverText functionality for SchemaVersion_ 3_0
 							if (DataAccessStatic.HasAnswerHoverText(m_eCurrentSchemaVersion) && !DR.IsNull("Text"))
-								answer.HoverText = DataAccessStatic.Translate(DR["Text"].ToString(), TranslationTables.WrappingAnswerHoverData, answer.ID.ToString(), @"Text", m_bEnableTranslator, m_oTranslator);
+								answer.HoverText = DataAccessStatic.Translate(DR["Text"].ToString(), TranslationTables.WrappingAnswersHoverData, answer.ID.ToString(), @"Text", m_bEnableTranslator, m_oTranslator);
 
 							question.Answers.Add(answer);
 						}

@@ -144,7 +144,7 @@ namespace WeltaRia.Data
                             // The display name is translated here, before the BackendName fallback
                             // below. A blank BackendName therefore takes the translated name.
                             oNewMullAnswer.DisplayName = DataAccessStatic.Translate((string)oRow["DisplayName"].ToString(),
-                                                                                     TranslationTables.MullOptions,
+                                                                                     TranslationTables.Mulls,
                                                                                      oNewMullAnswer.ID.ToString(),
                                                                                      "DisplayName",
                                                                                      m_bEnableTranslator,
@@ -292,7 +292,7 @@ namespace WeltaRia.Data
                                     // and answer ID as the display name, but under the
                                     // HelpDescription field key.
                                     oNewMullAnswer.HelpDescription = DataAccessStatic.Translate(oRow["HelpDescription"].ToString(),
-                                                                                                TranslationTables.MullOptions,
+                                                                                                TranslationTables.Mulls,
                                                                                                 oNewMullAnswer.ID.ToString(),
                                                                                                 "HelpDescription",
                                                                                                 m_bEnableTranslator, m_oTranslator);

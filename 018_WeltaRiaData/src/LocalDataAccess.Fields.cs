@@ -49,7 +49,7 @@ namespace WeltaRia.Data
         private WebConfiguratorContext m_eWebContext;
         private Dictionary<int, Template> m_oSeriesFamilyCache;
         private Guid m_gClientID = Guid.Empty;
-        private Dictionary<int, LocalDataAccess> m_dicBrandToDA = null;
+        private Dictionary<int, IAppDataAccess> m_dicBrandToDA = null;
         private ZALDETIACacheGeneric<int, QuestionGroupList> m_WrapQACache;
         private ZALDETIACacheGeneric<int, AWindowset> m_WindowSetCache;
         protected string m_sCenterPointDB;
@@ -72,7 +72,7 @@ namespace WeltaRia.Data
         private Dictionary<string, string> m_oDimAttrBestFitCache;
         private Dictionary<QAPair, NomenclatureMappingRuleList> m_oCachedMappingRulesPerAnswer;
         private List<BrandDataAccessInitialization> m_oBrandInitList = null;
-        private List<DeferredConversionData> m_lDeferredConversionData;
+        protected List<DeferredConversionData> m_lDeferredConversionData;
         private bool m_bNewDimPricingTable = false;
         private ZALDETIACacheGeneric<int, Mull> m_VMullCache;
         private ZALDETIACacheGeneric<int, Mull> m_HMullCache;

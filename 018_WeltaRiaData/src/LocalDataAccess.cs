@@ -439,17 +439,17 @@ namespace WeltaRia.Data
 					{
 						// A limit of 0 loads every class of this type. Otherwise only IDs already
 						// present in the brand's cache are reloaded.
-						if (cache.GrilleAppLimit == 0 || ((WeltaRia.GrilleAppCacheInfo)((WeltaRia.PKCachedData)(cache.BrandCache[oinfo.BrandID])).GrilleAppCacheClass).ContainsKey(oinfo.ID))
+						if (cache.GrilleAppLimit == 0 || ((WeltaRia.GrilleAppCacheInfoList)((WeltaRia.PKCachedData)(cache.BrandCache[oinfo.BrandID])).GrilleAppCacheClass).ContainsKey(oinfo.ID))
 						{
 							ParadigmPlus.AGrilleApp oGrilleApp = (ParadigmPlus.AGrilleApp)GetGrilleApp(oinfo.ID);
 							// Entries already in the cache are re-added with MRU number -1. New
 							// entries take the cache's current MRU number. For example, with
 							// GrilleAppLimit 0 and ID 7 not yet cached, ID 7 gets
 							// CurrentGrilleAppMRUNumber.
-							int iMRUNumber = ((WeltaRia.GrilleAppCacheInfo)((WeltaRia.PKCachedData)(cache.BrandCache[oinfo.BrandID])).GrilleAppCacheClass).ContainsKey(oinfo.ID) ? -1 : m_oPKDataCache.CurrentGrilleAppMRUNumber;
+							int iMRUNumber = ((WeltaRia.GrilleAppCacheInfoList)((WeltaRia.PKCachedData)(cache.BrandCache[oinfo.BrandID])).GrilleAppCacheClass).ContainsKey(oinfo.ID) ? -1 : m_oPKDataCache.CurrentGrilleAppMRUNumber;
 							cache.BrandCache.AddGrilleAppClass(oinfo.BrandID, oinfo.ID, iMRUNumber, oGrilleApp);
 
-							DataAccessStatic.LogPKCacheClassAdd(oinfo.PKDLLType, oinfo.ID.ToString(), oGrilleApp, m_oAppConfig, m_iCurrentBrandID, ((CachedObjectMRU)((GrilleAppCacheInfo)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).GrilleAppCacheClass)[oinfo.ID]).MRUNumber);
+							DataAccessStatic.LogPKCacheClassAdd(oinfo.PKDLLType, oinfo.ID.ToString(), oGrilleApp, m_oAppConfig, m_iCurrentBrandID, ((CachedObjectMRU)((GrilleAppCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).GrilleAppCacheClass)[oinfo.ID]).MRUNumber);
 						}
 					}
 					catch (Exception oEx)
@@ -460,13 +460,13 @@ namespace WeltaRia.Data
 				case PKDLLTypes.AGrillePattern: // GrilleHash
 					try
 					{
-						if (cache.GrillePatternLimit == 0 || ((GrillePatternCacheInfo)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).GrillePatternCacheClass).ContainsKey(oinfo.ID))
+						if (cache.GrillePatternLimit == 0 || ((GrillePatternCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).GrillePatternCacheClass).ContainsKey(oinfo.ID))
 						{
 							AGrillePattern oGrilleHash = (AGrillePattern)GetGrillePattern(oinfo.ID);
 
-							int iMRUNumber = ((GrillePatternCacheInfo)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).GrillePatternCacheClass).ContainsKey(oinfo.ID) ? -1 : m_oPKDataCache.CurrentGrillePatternMRUNumber;
+							int iMRUNumber = ((GrillePatternCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).GrillePatternCacheClass).ContainsKey(oinfo.ID) ? -1 : m_oPKDataCache.CurrentGrillePatternMRUNumber;
 							cache.BrandCache.AddGrillePatternClass(oinfo.BrandID, oinfo.ID, iMRUNumber, oGrilleHash);
-							DataAccessStatic.LogPKCacheClassAdd(oinfo.PKDLLType, oinfo.ID.ToString(), oGrilleHash, m_oAppConfig, m_iCurrentBrandID, ((CachedObjectMRU)((GrillePatternCacheInfo)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).GrillePatternCacheClass)[oinfo.ID]).MRUNumber);
+							DataAccessStatic.LogPKCacheClassAdd(oinfo.PKDLLType, oinfo.ID.ToString(), oGrilleHash, m_oAppConfig, m_iCurrentBrandID, ((CachedObjectMRU)((GrillePatternCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).GrillePatternCacheClass)[oinfo.ID]).MRUNumber);
 						}
 					}
 					catch (Exception oEx)
@@ -477,9 +477,9 @@ namespace WeltaRia.Data
 				case PKDLLTypes.AWindow: //Windows
 					try
 					{
-						if (cache.WindowLimit == 0 || ((WindowCacheInfo)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).WindowCacheClass).ContainsKey(oinfo.ID))
+						if (cache.WindowLimit == 0 || ((WindowCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).WindowCacheClass).ContainsKey(oinfo.ID))
 						{
-							if (((WindowCacheInfo)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).WindowCacheClass).ContainsKey(oinfo.ID))
+							if (((WindowCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).WindowCacheClass).ContainsKey(oinfo.ID))
 							{
 								// Windows are stored as clones, so the cached copy is separate
 								// from the object returned by GetWindow.
@@ -490,7 +490,7 @@ namespace WeltaRia.Data
 								cache.BrandCache.AddWindowClass(oinfo.BrandID, oinfo.ID, m_oPKDataCache.CurrentWindowMRUNumber, (AWindow)((AWindow)(this.GetWindow(oinfo.ID))).Clone());
 							}
 
-							DataAccessStatic.LogPKCacheClassAdd(oinfo.PKDLLType, oinfo.ID.ToString(), ((WindowCacheInfo)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).WindowCacheClass)[oinfo.ID].Window, m_oAppConfig, m_iCurrentBrandID, ((CachedObjectMRU)((WindowCacheInfo)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).WindowCacheClass)[oinfo.ID]).MRUNumber);
+							DataAccessStatic.LogPKCacheClassAdd(oinfo.PKDLLType, oinfo.ID.ToString(), ((WindowCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).WindowCacheClass)[oinfo.ID].Window, m_oAppConfig, m_iCurrentBrandID, ((CachedObjectMRU)((WindowCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).WindowCacheClass)[oinfo.ID]).MRUNumber);
 						}
 					}
 					catch (Exception oEx)
@@ -514,7 +514,7 @@ namespace WeltaRia.Data
 				case PKDLLTypes.AMullWindowGroup: //Wrapping
 					try
 					{
-						cache.BrandCache.AddWrappingClass(oinfo.BrandID, oinfo.ID, ((AMullWindowGroup)this.GetMullWindowGroup(oinfo.ID)).WrappingDLL);
+						cache.BrandCache.AddWrappingClass(oinfo.BrandID, oinfo.ID, ((AMullWindowGroup)this.GetMullWindowGroup(oinfo.ID, -1, -1)).WrappingDLL);
 						DataAccessStatic.LogPKCacheClassAdd(oinfo.PKDLLType, oinfo.ID.ToString(), ((PKCachedData)(cache.BrandCache[oinfo.BrandID])).WrappingCacheClass[oinfo.ID], m_oAppConfig, m_iCurrentBrandID, -1);
 					}
 					catch (Exception oEx)
@@ -525,21 +525,21 @@ namespace WeltaRia.Data
 				case PKDLLTypes.AVSAPKLibrary: //PKLibraryClasses
 					try
 					{
-						if (cache.PKLibraryLimit == 0 || ((PKLibraryCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).PKLibraryCacheClass).ContainsKey(oinfo.ID))
+						if (cache.PKLibraryLimit == 0 || ((PKLibraryAssemblyCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).PKLibraryCacheClass).ContainsKey(oinfo.ID))
 						{
 							int iMRUNumber = -1;
-							if (((PKLibraryCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).PKLibraryCacheClass).ContainsKey(oinfo.ID))
+							if (((PKLibraryAssemblyCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).PKLibraryCacheClass).ContainsKey(oinfo.ID))
 							{
 								iMRUNumber = m_oPKDataCache.CurrentPKLibraryMRUNumber;
 							}
 
 							// A PK library ID can hold several classes; each class name already
 							// recorded for that ID is loaded and added separately.
-							foreach (string sClass in ((PKLibraryCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).PKLibraryCacheClass)[oinfo.ID].Keys)
+							foreach (string sClass in ((PKLibraryAssemblyCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).PKLibraryCacheClass)[oinfo.ID].Keys)
 							{
-								AVSAPKLibrary oPKLibrary = (AVSAPKLibrary)GetPKLibrary(oinfo.ID, ((CachedObjectMRU)((PKLibraryCacheInfo)((PKLibraryCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).PKLibraryCacheClass)[oinfo.ID])[sClass]).ClassName);
-								cache.BrandCache.AddPKLibraryClass(oinfo.BrandID, oinfo.ID, ((CachedObjectMRU)((PKLibraryCacheInfo)((PKLibraryCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).PKLibraryCacheClass)[oinfo.ID])[sClass]).ClassName, iMRUNumber, oPKLibrary);
-								DataAccessStatic.LogPKCacheClassAdd(oinfo.PKDLLType, oinfo.ID.ToString(), oPKLibrary, m_oAppConfig, m_iCurrentBrandID, ((CachedObjectMRU)((PKLibraryCacheInfo)((PKLibraryCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).PKLibraryCacheClass)[oinfo.ID])[sClass]).MRUNumber);
+								AVSAPKLibrary oPKLibrary = (AVSAPKLibrary)GetPKLibrary(oinfo.ID, ((CachedObjectMRU)((PKLibraryCacheInfoList)((PKLibraryAssemblyCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).PKLibraryCacheClass)[oinfo.ID])[sClass]).ClassName);
+								cache.BrandCache.AddPKLibraryClass(oinfo.BrandID, oinfo.ID, ((CachedObjectMRU)((PKLibraryCacheInfoList)((PKLibraryAssemblyCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).PKLibraryCacheClass)[oinfo.ID])[sClass]).ClassName, iMRUNumber, oPKLibrary);
+								DataAccessStatic.LogPKCacheClassAdd(oinfo.PKDLLType, oinfo.ID.ToString(), oPKLibrary, m_oAppConfig, m_iCurrentBrandID, ((CachedObjectMRU)((PKLibraryCacheInfoList)((PKLibraryAssemblyCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).PKLibraryCacheClass)[oinfo.ID])[sClass]).MRUNumber);
 							}
 						}
 					}

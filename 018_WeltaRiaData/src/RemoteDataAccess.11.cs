@@ -631,7 +631,7 @@ namespace WeltaRia.Data
                         {
                             if (readAttributes["Text"] != DBNull.Value)
                             {
-                                oAnswer.HoverText = DataAccessStatic.Translate(readAttributes["Text"].ToString(), TranslationTables.WrappingAnswerHoverText,
+                                oAnswer.HoverText = DataAccessStatic.Translate(readAttributes["Text"].ToString(), TranslationTables.WrappingAnswersHoverData,
                                     oAnswer.ID.ToString(), "Text", m_bEnableTranslator, m_oTranslator);
                             }
                         }

@@ -412,8 +412,8 @@ namespace WeltaRia.Data
 							edefLastGlass.QuestionsAnswers = new GenericQuestionToAnswerList();
 						}
 						edefLastGlass.QuestionsAnswers.Add(new GenericQuestionToAnswer(
-							QuestionID: new Guid(oDataReader["QuestionID"].ToString()),
-							AnswerID: new Guid(oDataReader["AnswerID"].ToString()))
+							gQuestionID: new Guid(oDataReader["QuestionID"].ToString()),
+							gAnswerID: new Guid(oDataReader["AnswerID"].ToString()))
 						);
 					}
 				}

@@ -211,7 +211,7 @@ namespace WeltaRia.Data
                         }
                         if (rs["DisplayName"] != DBNull.Value)
                         {
-                            oWindowDimensionGroup.DisplayName = DataAccessStatic.Translate(Convert.ToString(rs["DisplayName"]), TranslationTables.DimensionGroup, oWindowDimensionGroup.GroupID.ToString(), "DisplayName", m_bEnableTranslator, m_oTranslator);
+                            oWindowDimensionGroup.DisplayName = DataAccessStatic.Translate(Convert.ToString(rs["DisplayName"]), TranslationTables.WindowDimensionGroups, oWindowDimensionGroup.GroupID.ToString(), "DisplayName", m_bEnableTranslator, m_oTranslator);
                         }
                         // BackendName and GroupOrder are overwritten without a NULL check. A NULL
                         // GroupOrder makes int.Parse throw.
@@ -283,7 +283,7 @@ namespace WeltaRia.Data
                         }
                         if (rs["DisplayName"] != DBNull.Value)
                         {
-                            oWrappingQAGroup.DisplayName = DataAccessStatic.Translate(Convert.ToString(rs["DisplayName"]), TranslationTables.WrappingQAGroup, oWrappingQAGroup.GroupID.ToString(), "DisplayName", m_bEnableTranslator, m_oTranslator);
+                            oWrappingQAGroup.DisplayName = DataAccessStatic.Translate(Convert.ToString(rs["DisplayName"]), TranslationTables.WrappingQAGroups, oWrappingQAGroup.GroupID.ToString(), "DisplayName", m_bEnableTranslator, m_oTranslator);
                         }
                         oWrappingQAGroup.BackendName = Convert.ToString(rs["BackendName"]);
                         oWrappingQAGroup.GroupOrder = int.Parse(Convert.ToString(rs["GroupOrder"]));

@@ -549,7 +549,7 @@ namespace WeltaRia.Data
 
         public void GetPreferenceLookupDictionary(out IDictionary<string, clsPreferences> DimensionPreferences, out IDictionary<string, clsPreferences> NonDimensionPreferences)
         {
-            AttributeDisplayData.GetPreferenceLookupDictionary(preferences, out DimensionPreferences, out NonDimensionPreferences);
+            AttributeDisplayData.GetPreferenceLookupDictionary(preferences, out DimensionPreferences, out NonDimensionPreferences, null);
         }
 
         /// <summary>

@@ -285,7 +285,7 @@ namespace WeltaRia.Data
             {
                 // The filtered window set cache is passed by ref, so this call can replace
                 // m_FilteredWindowSetsCache for later filter checks.
-                return DataAccessStatic.IsWindowSetsQuickcodesAtRoot(pplusConn, true, m_eCurrentSchemaVersion, oClientInfo, oUser, m_eWebContext, ref m_FilteredWindowSetsCache, CentralizedProductFilterRules, m_oCache: m_oCache, oCacheSettings: m_oCacheSettings);
+                return DataAccessStatic.IsWindowSetsQuickcodesAtRoot(pplusConn, true, m_eCurrentSchemaVersion, oClientInfo, oUser, m_eWebContext, ref m_FilteredWindowSetsCache, CentralizedProductFilterRules, null, m_oCache, m_oCacheSettings);
             }
         }
 

@@ -510,7 +510,7 @@ namespace WeltaRia.Data
                                         if (!oCache.ParametricCacheClass.ContainsKey(Class))
                                         {
                                             oCache.ParametricCacheClass.Add(Class, (AParametric)oRet.Clone());
-                                            DataAccessStatic.LogPKCacheClassAdd(PKDLLTypes.Parametric, Class, oRet, m_oAppConfig, m_iCurrentBrandID);
+                                            DataAccessStatic.LogPKCacheClassAdd(PKDLLTypes.Parametric, Class, oRet, m_oAppConfig, m_iCurrentBrandID, -1);
                                         }
                                     }
                                 }
@@ -545,7 +545,7 @@ namespace WeltaRia.Data
                                                 DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.Parametric, Class, false, oRet, m_oAppConfig, CreatingPKCache, m_iCurrentBrandID, m_oPKDataCache.PKCacheUsedExclusions);
                                                 //Add new ondemand to cache
                                                 oCache.ParametricCacheClass.Add(Class, (AParametric)oRet.Clone());
-                                                DataAccessStatic.LogPKCacheClassAdd(PKDLLTypes.Parametric, Class, oRet, m_oAppConfig, m_iCurrentBrandID);
+                                                DataAccessStatic.LogPKCacheClassAdd(PKDLLTypes.Parametric, Class, oRet, m_oAppConfig, m_iCurrentBrandID, -1);
                                             }
                                         }
                                     }

@@ -574,10 +574,10 @@ namespace WeltaRia.Data
                 }
 
                 oWindowSet.DisplayName = DataAccessStatic.Translate(oWindowSetRow["DISPNAME"].ToString(),
-                                                                    TranslationTables.Window, oWindowSet.WSID.ToString(),
+                                                                    TranslationTables.Windows, oWindowSet.WSID.ToString(),
                                                                     "DispName", m_bEnableTranslator, m_oTranslator);
                 oWindowSet.Name = DataAccessStatic.Translate(oWindowSetRow["Name"].ToString(),
-                                                             TranslationTables.Window, oWindowSet.WSID.ToString(),
+                                                             TranslationTables.Windows, oWindowSet.WSID.ToString(),
                                                              "Name", m_bEnableTranslator, m_oTranslator);
                 oWindowSet.TreeID = (int)oWindowSetRow["TreeID"];
                 if (m_eCurrentSchemaVersion >= DBSchemaVersions.Beta2_ForSERIES)
@@ -720,7 +720,7 @@ namespace WeltaRia.Data
 
                 // A clone is cached, so the returned instance can be changed without affecting the
                 // cache.
-                m_WindowSetCache.AddData(oWindowSet.Clone(), WSID);
+                m_WindowSetCache.AddData((AWindowset)oWindowSet.Clone(), WSID);
               }
             }
           }

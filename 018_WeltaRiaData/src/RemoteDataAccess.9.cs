@@ -39,7 +39,7 @@ namespace WeltaRia.Data
                     {
                         // false skips RequireAllUnitsInWindowSetSelected, so window set dimensions
                         // keep that property's default.
-                        myList.Add(LoadDimensionReader(reader, TranslationTables.Dimensions_WindowSets_DisplayName, false));
+                        myList.Add(LoadDimensionReader(reader, TranslationTables.Dimensions, false));
                     }
                 }
             }
@@ -47,7 +47,7 @@ namespace WeltaRia.Data
             // The answers are loaded only after the dimension reader has been disposed, because
             // the same connection is reused and it can hold only one open reader at a time unless
             // MARS is enabled.
-            DataAccessStatic.LoadDimensionAnswers(WSID, myList, TranslationTables.DimensionsAnswers_WindowSets_DisplayName, true,
+            DataAccessStatic.LoadDimensionAnswers(WSID, myList, TranslationTables.DimensionAnswers, true,
                 pplusConn, m_eCurrentSchemaVersion, m_bEnableTranslator, m_oTranslator);
 
             return myList;
@@ -180,12 +180,12 @@ namespace WeltaRia.Data
                         {
                             while (reader.Read())
                             {
-                                myList.Add(LoadDimensionReader(reader, TranslationTables.WindowGroupDimension_DisplayName, false));
+                                myList.Add(LoadDimensionReader(reader, TranslationTables.WindowGroupDimensions, false));
                             }
                         }
                     }
 
-                    DataAccessStatic.LoadDimensionAnswers(WGID, myList, TranslationTables.WindowGroupDimension_AnswerDisplayName, true,
+                    DataAccessStatic.LoadDimensionAnswers(WGID, myList, TranslationTables.WindowGroupDimensionAnswers, true,
                         pplusConn, m_eCurrentSchemaVersion, m_bEnableTranslator, m_oTranslator);
                 }
             }
@@ -459,7 +459,7 @@ namespace WeltaRia.Data
                         if (myReader["DisplayName"] != DBNull.Value)
                         {
                             oAnswer.DisplayName = DataAccessStatic.Translate(myReader["DisplayName"].ToString(),
-                                TranslationTables.Mulls_DisplayName,
+                                TranslationTables.Mulls,
                                 oAnswer.ID.ToString(),
                                 "DisplayName",
                                 m_bEnableTranslator,
@@ -576,7 +576,7 @@ namespace WeltaRia.Data
                                 // The help text shares the mull display-name translation table and
                                 // is keyed by the field name HelpDescription.
                                 oAnswer.HelpDescription = DataAccessStatic.Translate(myReader["HelpDescription"].ToString(),
-                                    TranslationTables.Mulls_DisplayName,
+                                    TranslationTables.Mulls,
                                     oAnswer.ID.ToString(),
                                     "HelpDescription",
                                     m_bEnableTranslator,

@@ -63,7 +63,7 @@ namespace WeltaRia.Data
                 writer.Write(true);
                 DimensionListBinarySerializer.GetBinarySerialization(writer, true,
                     this.Dimensions, new PKDataSerializationTag(pkTag.Translator,
-                        new List<TranslationTables> { TranslationTables.WindowDimension, TranslationTables.WindowDimensionValue }));
+                        new List<TranslationTables> { TranslationTables.WindowDimensions, TranslationTables.WindowDimensionAnswers }));
             }
             else
             {
@@ -108,7 +108,7 @@ namespace WeltaRia.Data
             {
                 //Signify that we are serializing with tag data
                 writer.Write(true);
-                WrappingQAGroupBinarySerializer.GetBinarySerialization(writer, true, this.WrappingQAGroup, new PKDataSerializationTag(pkTag.Translator, new List<TranslationTables> { TranslationTables.WrappingQAGroup }));
+                WrappingQAGroupBinarySerializer.GetBinarySerialization(writer, true, this.WrappingQAGroup, new PKDataSerializationTag(pkTag.Translator, new List<TranslationTables> { TranslationTables.WrappingQAGroups }));
             }
             else
             {
@@ -238,7 +238,7 @@ namespace WeltaRia.Data
                 // tables used by WindowDataWrapper.
                 DimensionListBinarySerializer.GetBinarySerialization(writer, true,
                     this.Dimensions, new PKDataSerializationTag(pkTag.Translator,
-                        new List<TranslationTables> { TranslationTables.Dimension, TranslationTables.DimensionValue }));
+                        new List<TranslationTables> { TranslationTables.Dimensions, TranslationTables.DimensionAnswers }));
             }
             else
             {
@@ -388,7 +388,7 @@ namespace WeltaRia.Data
                 // thing that differs from GrillePatternDataWrapper.
                 QuestionListBinarySerializer.GetBinarySerialization(writer, true,
                     this.Questions, new PKDataSerializationTag(pkTag.Translator,
-                        new List<TranslationTables> { TranslationTables.OpptyArea, TranslationTables.Answer }));
+                        new List<TranslationTables> { TranslationTables.OpptyArea, TranslationTables.Answers }));
             }
             else
             {
@@ -448,7 +448,7 @@ namespace WeltaRia.Data
                 // question group tables.
                 QuestionGroupListBinarySerializer.GetBinarySerialization(writer, true,
                     this.Questions, new PKDataSerializationTag(pkTag.Translator,
-                        new List<TranslationTables> { TranslationTables.Question, TranslationTables.QuestionOption, TranslationTables.WrappingQuestionGroup }));
+                        new List<TranslationTables> { TranslationTables.Questions, TranslationTables.QuestionOption, TranslationTables.WrappingQuestionGroups }));
             }
             else
             {
@@ -507,7 +507,7 @@ namespace WeltaRia.Data
                 // Dimensions here are tagged for the dimension group tables.
                 DimensionListBinarySerializer.GetBinarySerialization(writer, true,
                     this.Dimensions, new PKDataSerializationTag(pkTag.Translator,
-                        new List<TranslationTables> { TranslationTables.DimensionGroup, TranslationTables.DimensionGroupDimension}));
+                        new List<TranslationTables> { TranslationTables.WindowDimensionGroups, TranslationTables.DimensionGroupDimension}));
             }
             else
             {

@@ -1,9 +1,6 @@
 using ZALDETIA.CommonLibrary;
 using WeltaRia;
-using WeltaRia.BaseServices;
-using WeltaRia.BaseService;
-using WeltaRia.BaseEngine;
-using WeltaRia.BaseConfiguration;
+using PKConversionErrorLevels = WeltaRia.PKConversionErrorLevels;
 using System;
 using System.IO;
 using System.Xml;
@@ -46,8 +43,8 @@ namespace ZALDETIA.UpdatePKBusinessLogic
 
         /// <summary>
         /// Builds the error list for a refreshed line item and may raise lim.StopType as a side
-        /// effect. A warning lifts a StopType of None to ManualStop. When
-        /// PKConversionWarningsAreErrors is on, any entry at all forces FullStop.
+        /// effect. A warning lifts a StopType of None to Stop. When
+        /// PKConversionWarningsAreErrors is on, any entry at all forces HardStop.
         /// </summary>
         public static List<UpdatePKError> GetResultErrors(ZALDETIA.CommonLibrary.Quotation.clsLineItemMaster lim, string errorXML, bool success, ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration appConfig, ZALDETIA.CommonLibrary.Quotation.clsQuotation quote, string productGroupFailureMessage)
         {
@@ -59,28 +56,28 @@ namespace ZALDETIA.UpdatePKBusinessLogic
             // MinValue stands for no order.
             if (appConfig.UseProductGroupDates && !quote.WasBooked && quote.FirstOrderDate == DateTime.MinValue)
             {
-                if (lim.UseablePermission == UseablePermissions.ProductGroupFailure || lim.UseablePermission == UseablePermissions.PricingFailure || lim.UseablePermission == UseablePermissions.DateFailure)
+                if (lim.UseablePermission == UseablePermissions.NotValidForProductGroup || lim.UseablePermission == UseablePermissions.PricingNotValid || lim.UseablePermission == UseablePermissions.NotValidForStartStopDate)
                 {
                     string sMessage = string.Empty;
 
                     switch (lim.UseablePermission)
                     {
-                        case UseablePermissions.ProductGroupFailure:
+                        case UseablePermissions.NotValidForProductGroup:
                             // A caller-supplied message takes priority over the default resource
                             // text. Whitespace-only counts as not supplied.
                             sMessage = string.IsNullOrWhiteSpace(productGroupFailureMessage) ? ZALDETIA.UpdatePKBusinessLogic.resources.Strings.NotValidForProductGroup : productGroupFailureMessage;
                             break;
-                        case UseablePermissions.PricingFailure:
+                        case UseablePermissions.PricingNotValid:
                             sMessage = ZALDETIA.UpdatePKBusinessLogic.resources.Strings.PricingNotValid;
                             break;
-                        case UseablePermissions.DateFailure:
+                        case UseablePermissions.NotValidForStartStopDate:
                             sMessage = ZALDETIA.UpdatePKBusinessLogic.resources.Strings.NotValidForStartStopDate;
                             break;
 
                     }
                     // These permission failures are recorded at Info level, so on their own they
                     // never make HasFatalErrors true.
-                    UpdatePKError err = new UpdatePKError(sMessage, PKConversionErrorLevels.Info);
+                    UpdatePKError err = new UpdatePKError(sMessage, PKConversionErrorLevels.Information);
                     lErrorList.Add(err);
                 }
             }
@@ -105,10 +102,10 @@ namespace ZALDETIA.UpdatePKBusinessLogic
                             if (error.ErrorLevel == PKConversionErrorLevels.Warning)
                             {
                                 // Only an item that is not already stopped is lifted to
-                                // ManualStop, so an existing stop type is never lowered.
+                                // Stop, so an existing stop type is never lowered.
                                 if (lim.StopType == StopTypeEnum.None)
                                 {
-                                    lim.StopType = StopTypeEnum.ManualStop;
+                                    lim.StopType = StopTypeEnum.Stop;
                                 }
                             }
                             lErrorList.Add(error);
@@ -116,22 +113,22 @@ namespace ZALDETIA.UpdatePKBusinessLogic
                     }
                     catch
                     {
-                        lErrorList.Add(new UpdatePKError(errorXML, PKConversionErrorLevels.Info));
+                        lErrorList.Add(new UpdatePKError(errorXML, PKConversionErrorLevels.Information));
                     }
                 }
             }
             else if (!success)
             {
                 //This means that an error was expected, but PK did not return an error.
-                lErrorList.Add(new UpdatePKError(resources.Strings.UnitCouldNotBeUpdated, PKConversionErrorLevels.Info));
+                lErrorList.Add(new UpdatePKError(resources.Strings.UnitCouldNotBeUpdated, PKConversionErrorLevels.Information));
             }
 
             //The user wants warnings and errors to be changed to a stop type of error.
             if (lErrorList.Count > 0 && appConfig.PKConversionWarningsAreErrors)
             {
                 // Runs after all entries are collected, so Info-level entries count as well, and
-                // it overrides any ManualStop set above.
-                lim.StopType = StopTypeEnum.FullStop;
+                // it overrides any Stop set above.
+                lim.StopType = StopTypeEnum.HardStop;
 
             }
 
@@ -165,7 +162,7 @@ namespace ZALDETIA.UpdatePKBusinessLogic
             foreach (XmlNode node in xmlDocument.DocumentElement.ChildNodes)
             {
                 string sMessage = string.Empty;
-                PKConversionErrorLevels errorLev = PKConversionErrorLevels.Info;
+                PKConversionErrorLevels errorLev = PKConversionErrorLevels.Information;
                 //Get error levelif it is already set
                 if (node.Attributes["ErrorLevel"] != null)
                 {
@@ -499,7 +496,7 @@ namespace ZALDETIA.UpdatePKBusinessLogic
         public UpdatePKError()
         {
             Message = string.Empty;
-            ErrorLevel = PKConversionErrorLevels.Info;
+            ErrorLevel = PKConversionErrorLevels.Information;
         }
 
         public UpdatePKError(string message, PKConversionErrorLevels errorLevel)

@@ -9,7 +9,7 @@ namespace ZALDETIA.CommonLibrary
     public class clsPrefQuestion
     {
         public string Name { get; set; }
-        public QuestionTypes QuestionType { get; set; }
+        public WeltaRia.QuestionTypes QuestionType { get; set; }
         public List<clsPrefAnswer> Answers { get; } = new List<clsPrefAnswer>();
 
         public void AddAnswer(clsPrefAnswer answer) => Answers.Add(answer);

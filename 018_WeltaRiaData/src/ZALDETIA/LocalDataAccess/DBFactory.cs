@@ -998,7 +998,7 @@ namespace ZALDETIA.LocalDataAccess
         {
             byte[] buffer = new byte[32];
 
-            return buffer.Reverse().ToArray();
+            return Enumerable.Reverse(buffer).ToArray();
         }
     }
 }

@@ -1,0 +1,86 @@
+using System;
+using System.Collections;
+using System.Data.SQLite;
+using System.IO;
+using System.Linq;
+using WeltaRia;
+using WeltaRia.Data;
+using ZALDETIA.CommonLibrary;
+using Xunit;
+
+namespace Suite.Tests
+{
+    public class WeltaRiaDataTests
+    {
+        /// <summary>
+        /// Makes a product database file with the given tables in a brand folder of its own, opens it through
+        /// LocalDataAccess as the configurator does (working path first, then Initialize) and runs the test on it.
+        /// </summary>
+        private static void WithLocalDatabase(int brandID, string[] sql, Action<LocalDataAccess> test)
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "weltaria-data-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            string path = Path.Combine(folder, "ParadigmPlus.db3");
+            using (var conn = new SQLiteConnection("Data Source=" + path))
+            {
+                conn.Open();
+                foreach (string statement in sql)
+                {
+                    new SQLiteCommand(statement, conn).ExecuteNonQuery();
+                }
+            }
+            var da = new LocalDataAccess();
+            try
+            {
+                da.WorkingPath = folder;
+                da.Initialize(path, null, null, null, null, null, null, null, PKDataMethods.DBDriven, new ParadigmPlusAppConfig((string)null), brandID,
+                    new Hashtable(), DateTime.Today, DateTime.Today, false, null, null, brandID, ManufacturerMeasurementTypes.Imperial,
+                    ManufacturerMeasurementTypes.Imperial, "", null, null, null, null, null, null, DateTime.Today, null, null, null, WebConfiguratorContext.None);
+                test(da);
+            }
+            finally
+            {
+                da.Dispose();
+                SQLiteConnection.ClearAllPools();
+                Directory.Delete(folder, true);
+            }
+        }
+
+        [Fact]
+        public void WindowSetsOfATreeNodeAreLoadedFromTheLocalDatabaseInTheirOrder()
+        {
+            WithLocalDatabase(71, new[] {
+                "CREATE TABLE WindowSets (WindowSetID int, TreeID int, Name text, DispName text, fldOrder int, Icon blob)",
+                "INSERT INTO WindowSets VALUES (11, 5, 'DH', 'Double Hung', 2, NULL)",
+                "INSERT INTO WindowSets VALUES (12, 5, 'CA', 'Casement', 1, NULL)",
+                "INSERT INTO WindowSets VALUES (13, 6, 'SL', 'Slider', 1, NULL)" }, da =>
+            {
+                WindowSetImagesList sets = da.GetWindowSetImages(5);
+                Assert.Equal(new[] { "Casement", "Double Hung" }, sets.Select(s => s.Name));
+                Assert.Equal(new[] { 12, 11 }, sets.Select(s => s.WindowSetID));
+                Assert.All(sets, s => Assert.Equal(71, s.BrandID));
+            });
+        }
+
+        [Fact]
+        public void QuickCodeIsTakenFromTheStandardsBeforeTheQuickCodeTable()
+        {
+            Guid standard = Guid.NewGuid(), quickCode = Guid.NewGuid();
+            WithLocalDatabase(72, new[] {
+                "CREATE TABLE WindowsetStandards (StandardID guid, QuickCode text, WSID int)",
+                "CREATE TABLE WindowsetStandards2 (StandardID guid, QuickCode text, WSID int, Height real, Width real, NumberWide int)",
+                "CREATE TABLE QuickCode (ID guid, Code text, StopAtLayout int, WindowSetID int, NumberWide int)",
+                "CREATE TABLE FullyConfiguredQuickCodes (ID guid, QuickCode text)",
+                "INSERT INTO WindowsetStandards VALUES ('" + standard + "', 'EW1', 11)",
+                "INSERT INTO QuickCode VALUES ('" + Guid.NewGuid() + "', 'EW1', 0, 11, 1)",
+                "INSERT INTO QuickCode VALUES ('" + quickCode + "', 'EW2', 1, 12, 2)" }, da =>
+            {
+                QuickCode first = da.GetQuickCode("EW1"), second = da.GetQuickCode("EW2");
+                Assert.Equal(new object[] { QuickCodeTypes.WindowStandards, standard, 11, 72 }, new object[] { first.QuickCodeType, first.ID, first.WSID, first.BrandID });
+                Assert.Equal(new object[] { QuickCodeTypes.UnconfiguredQuickCode, quickCode, 12, true, 2 },
+                    new object[] { second.QuickCodeType, second.ID, second.WSID, second.StopAtLayout, second.NumberWide });
+                Assert.Null(da.GetQuickCode("NONE"));
+            });
+        }
+    }
+}
