@@ -348,6 +348,10 @@ namespace WeltaRia.WebCommon
         /// </summary>
         Legacy,
         UTF8,
+        /// <summary>
+        /// No version stored.
+        /// </summary>
+        Unknown,
     }
 
     public static class QuoteHashTypeStatic

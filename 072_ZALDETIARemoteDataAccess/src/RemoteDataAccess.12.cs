@@ -760,7 +760,7 @@ namespace ZALDETIA.RemoteDataAccess
                                                     QuoteService QS)
         {
             if (QS.InsertCompressedMessagesNQuotes3(ref key, oUser.UserID,
-                oUser.MachineID, tableID, type, chunkSeq, chunkData) == ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes.Success)
+                oUser.MachineID, tableID, type, chunkSeq, chunkData) == WeltaRia.WebCommon.ReturnCodes.Success)
                 return true;
             else
                 return false;

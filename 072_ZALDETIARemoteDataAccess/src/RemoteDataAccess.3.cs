@@ -385,7 +385,7 @@ namespace ZALDETIA.RemoteDataAccess
       string tempCacheOptions = string.Empty;
       // Cache options are a separate call; failure or an empty string leaves the existing
       // CacheOptions unchanged and does not affect the return code of FillUser.
-      if (secureservices.GetUserCacheOptions(ref tempCacheOptions, this.oUser.UserID, this.oUser.MachineID) == global::ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes.Success
+      if (secureservices.GetUserCacheOptions(ref tempCacheOptions, this.oUser.UserID, this.oUser.MachineID) == WeltaRia.WebCommon.ReturnCodes.Success
         && tempCacheOptions != null && tempCacheOptions.Length != 0)
       {
         this.oUser.CacheOptions.LoadSerialization(tempCacheOptions);
@@ -468,7 +468,7 @@ namespace ZALDETIA.RemoteDataAccess
       }
       string tempCacheOptions = string.Empty;
       // Same cache option rule as the old path: only a successful, non-empty result is loaded.
-      if (secureservices.GetUserCacheOptions(ref tempCacheOptions, this.oUser.UserID, this.oUser.MachineID) == global::ZALDETIA.RemoteDataAccess.sParadigmPlus.ReturnCodes.Success
+      if (secureservices.GetUserCacheOptions(ref tempCacheOptions, this.oUser.UserID, this.oUser.MachineID) == WeltaRia.WebCommon.ReturnCodes.Success
         && tempCacheOptions != null && tempCacheOptions.Length != 0)
       {
         this.oUser.CacheOptions.LoadSerialization(tempCacheOptions);

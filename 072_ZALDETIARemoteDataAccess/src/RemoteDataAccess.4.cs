@@ -590,7 +590,7 @@ namespace ZALDETIA.RemoteDataAccess
 			ParadigmPlus.WebCommon.ReturnCodes currentStatus;
 			ZALDETIA.RemoteDataAccess.sParadigmPlus.SecureServices secureService;
 			int? remoteAPIVersion;
-			sParadigmPlus.ReturnCodes serviceReturnCode;
+			WeltaRia.WebCommon.ReturnCodes serviceReturnCode;
 
 			if (GetSecureServices(out secureService, out remoteAPIVersion, out currentStatus, null))
 			{

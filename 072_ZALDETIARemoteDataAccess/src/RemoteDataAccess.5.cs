@@ -230,7 +230,7 @@ namespace ZALDETIA.RemoteDataAccess
                             // mid-download. On an invalid session the user signs in again, the
                             // proxy header gets the new session id, and the unlock is retried
                             // once.
-                            if (qs.UnlockQuote(oUser.UserID, QuoteID) == ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes.InvalidSessionID)
+                            if (qs.UnlockQuote(oUser.UserID, QuoteID) == WeltaRia.WebCommon.ReturnCodes.InvalidSessionID)
                             {
                                 LoginUser();
                                 qs.ZALDETIASoapHeaderValue.SessionID = oUser.SessionCookie.SessionID;
@@ -339,7 +339,7 @@ namespace ZALDETIA.RemoteDataAccess
                             QuoteServicesParamObject p = new QuoteServicesParamObject(oQuote.QuotationID);
                             String outParam = p.GetSerialization();
 
-                            if (qs.GetInfoForQuoteWithNoChangedLines(ref outParam) == ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes.Success)
+                            if (qs.GetInfoForQuoteWithNoChangedLines(ref outParam) == WeltaRia.WebCommon.ReturnCodes.Success)
                             {
                                 p.LoadSerialization(outParam);
                                 oQuote.HasLinesThatHaveNotBeenOrdered = p.QuoteHasLinesThatHaveNotBeenOrdered;
@@ -355,6 +355,12 @@ namespace ZALDETIA.RemoteDataAccess
         /// public key, receives the server's public key and a key id, and sends its credentials
         /// encrypted with those keys. Older hosts use the plain call in AuthUserOld.
         /// </summary>
+        // The two-argument form AuthenticateUser calls: the application is not named.
+        private ReturnCodes AuthUser(IASIProgressCallback2 progress, string authenticationKey)
+        {
+            return AuthUser(progress, authenticationKey, AuthApplications.NotSpecified);
+        }
+
         private ReturnCodes AuthUser(IASIProgressCallback2 progress, string authenticationKey, AuthApplications authenticatingApp)
         {
             ReturnCodes rc;
@@ -579,6 +585,11 @@ namespace ZALDETIA.RemoteDataAccess
             // Signs in again without a progress callback, using the configured web authentication
             // key. Callers use this to retry after invalid credentials or an invalid session.
             return AuthenticateUser(null, appConfig.WebAuthenticationKey);
+        }
+
+        private int FindBestServer(ServiceType ServiceType)
+        {
+            return FindBestServer(ServiceType, null);
         }
 
         private int FindBestServer(ServiceType ServiceType, IASIProgressCallback2 progress)

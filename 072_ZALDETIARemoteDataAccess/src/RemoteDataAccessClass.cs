@@ -492,7 +492,7 @@ namespace ZALDETIA.RemoteDataAccess
         /// </summary>
         private bool InsertCompressedMessagesNQuotes(Guid key, Guid userID, Guid machineID, Guid quoteID, int chunkSeq, string chunkData, ZALDETIA.RemoteDataAccess.sQuote.QuoteService QS)
         {
-            return (QS.InsertCompressedMessagesNQuotes2(key, userID, machineID, quoteID, chunkSeq, chunkData) == ZALDETIA.RemoteDataAccess.sQuote.ReturnCodes.Success);
+            return (QS.InsertCompressedMessagesNQuotes2(key, userID, machineID, quoteID, chunkSeq, chunkData) == WeltaRia.WebCommon.ReturnCodes.Success);
         }
         #endregion
 

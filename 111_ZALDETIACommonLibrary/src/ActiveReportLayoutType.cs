@@ -4,6 +4,7 @@ namespace ZALDETIA.CommonLibrary
     public enum ActiveReportLayoutType
     {
         ActiveReportsTwo = 0,
-        ActiveReportsNine = 1
+        ActiveReportsNine = 1,
+        HTML = 2
     }
 }

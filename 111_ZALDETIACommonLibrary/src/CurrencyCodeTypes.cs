@@ -4,6 +4,8 @@ namespace ZALDETIA.CommonLibrary
     public enum CurrencyCodeTypes
     {
         US,
-        CDN
+        CDN,
+        USD = US,
+        Canada = CDN
     }
 }

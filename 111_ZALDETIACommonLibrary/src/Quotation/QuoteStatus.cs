@@ -51,6 +51,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         QuoteUnknown,
         InProcessing,
         Undefined = None,
-        FULLY_DELETED = Deleted
+        FULLY_DELETED = Deleted,
+        NotProcessed = InProcessing + 1
 	}
 }

@@ -26,6 +26,22 @@ namespace ZALDETIA.CommonLibrary
             return ZipData(Encoding.UTF8.GetPreamble().Concat(Encoding.UTF8.GetBytes(text)).ToArray(), password);
         }
 
+        /// <summary>
+        /// The text zipped in the default encoding, as servers before the UTF-8 version read it.
+        /// </summary>
+        public static byte[] ZipDataWithDefaultEncoding(string text, string password)
+        {
+            return ZipData(Encoding.Default.GetBytes(text), password);
+        }
+
+        /// <summary>
+        /// The text as UTF-8 bytes after the byte order mark (read back by GetStringForDefaultOrUTF8WithBOMEncodedBinaryData).
+        /// </summary>
+        public static byte[] ConvertStringToUTF8WithBOMEncodedBinaryData(string text)
+        {
+            return Encoding.UTF8.GetPreamble().Concat(Encoding.UTF8.GetBytes(text)).ToArray();
+        }
+
         public static byte[] ZipData(byte[] data)
         {
             return ZipData(data, null);

@@ -249,7 +249,8 @@ namespace ZALDETIA.AutoloaderLib.Shared
 		Other,
 		Centerpoint,
 		Calnovio,
-		Trackpoint
+		Trackpoint,
+		ManagerPro
 	}
 
 	/// <summary>

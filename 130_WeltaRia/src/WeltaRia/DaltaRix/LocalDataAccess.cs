@@ -104,8 +104,8 @@ namespace WeltaRia.DaltaRix
                                 // a later productionstatus of a different value never moves it
                                 // back.
                                 if (oLI.productionStatus == ProductionStatus.Produced &&
-                                    oLI.ManufacturingStatus == ManufacturingStatus.NotYetManufactured)
-                                    oLI.ManufacturingStatus = ManufacturingStatus.Manufactured;
+                                    oLI.ManufacturingStatus == (int)ManufacturingStatus.NotYetManufactured)
+                                    oLI.ManufacturingStatus = (int)ManufacturingStatus.Manufactured;
                                 break;
                             case "field1":
                                 // Assumes ExtraFields holds at least two slots. Otherwise this

@@ -1,0 +1,37 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.CommonLibrary;
+using ZALDETIA.LocalDataAccess;
+
+namespace Suite.Tests
+{
+    public class DaltaRixTests
+    {
+        [Fact]
+        public void ServerMessagesAreStoredOnceAndOnlyDisplayMessagesCountAsUnread()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "dx" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            clsApplicationConfiguration appConfig = new clsApplicationConfiguration(folder, true);
+            clsDataAccess lda = new clsDataAccess(appConfig.ClientTaxCodeLocation, folder, appConfig.BrandFilter, appConfig);
+            lda.Initialize(folder + @"\centerpoint.db3");
+            lda.UserID = Guid.NewGuid();
+            var messages = new WeltaRia.DaltaRix.LocalDataAccess(lda);
+
+            Message note = new Message { MessageID = Guid.NewGuid(), UserID = lda.UserID, MessageDate = DateTime.Now,
+                MessageName = "usermessage", MessageText = "<ZALDETIAMessage type=\"usermessage\" />", DisplayMessageToUser = true };
+            Message work = new Message { MessageID = Guid.NewGuid(), UserID = lda.UserID, MessageDate = DateTime.Now,
+                MessageName = "leadtime", MessageText = "<ZALDETIAMessage type=\"leadtime\" />", BackGroundProcessing = true };
+            Assert.True(messages.SaveMessages(new List<Message> { note, work }));
+            Assert.True(messages.SaveMessages(new List<Message> { note }));
+
+            // the note once (saved twice), the unfinished background message not
+            Assert.Equal(1, messages.GetUnreadMessageCount());
+            lda.Dispose();
+            Directory.Delete(folder, true);
+        }
+    }
+}
