@@ -12,7 +12,6 @@ using ZALDETIA.StockUnitDataAccess;
 
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
-using MindFusion.Common;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -8,7 +8,6 @@ using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
 using System.Windows.Forms;
 using ZALDETIA.IDataAccess;
-using MindFusion.Common;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

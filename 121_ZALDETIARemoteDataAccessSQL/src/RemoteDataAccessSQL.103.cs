@@ -14,7 +14,6 @@ using System.Runtime.Serialization.Formatters.Binary;
 using System.Windows.Forms;
 using System.Data.SqlTypes;
 using System.Drawing.Text;
-using MindFusion.Common;
 using System.Globalization;
 
 using CommonLibrary = ZALDETIA.CommonLibrary;

@@ -15,7 +15,6 @@ using Zaldetia.Authorization;
 using Calendar.Domain.DTO;
 using System.Text;
 using ZALDETIA.CommonLibrary.ABTesting;
-using MindFusion.Common;
 using WeltaRia.WebCommon;
 using static System.FormattableString;
 

@@ -15,7 +15,6 @@ using System.Net.Http;
 using Newtonsoft.Json;
 using ZALDETIA.ApplicationConfiguration;
 using System.Data.SqlTypes;
-using MindFusion.Common;
 using System.Windows.Forms;
 
 namespace ZALDETIA.RemoteDataAccessSQL

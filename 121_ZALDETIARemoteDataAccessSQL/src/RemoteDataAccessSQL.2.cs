@@ -10,7 +10,6 @@ using System.Text.RegularExpressions;
 using System.Web;
 using System.Net.Http;
 using Microsoft.Win32;
-using MindFusion.Common;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.UpdatePKBusinessLogic;

@@ -14,7 +14,6 @@ using System.Web;
 
 using Newtonsoft.Json;
 using Newtonsoft.Json.Linq;
-using MindFusion.Common.Database;
 using System.Xml.Linq;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;

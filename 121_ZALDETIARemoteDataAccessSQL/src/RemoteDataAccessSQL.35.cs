@@ -22,7 +22,6 @@ using FENMERO.ParadigmSqlRetry.SqlServer;
 
 using WeltaRia.WebCommon;
 using UPKData.UpdatePKBusinessLogic;
-using MindFusion.Common;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -6,7 +6,6 @@ using System.Data;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.IDataAccess;
 using System.Globalization;
-using MindFusion.Common;
 using ZALDETIA.CommonLibrary.Quotation;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 using Newtonsoft.Json;

@@ -16,7 +16,6 @@ using System.Data.Common;
 using System.Linq;
 using ZALDETIA.CommonLibrary.Inventory;
 using Newtonsoft.Json;
-using MindFusion.Common;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -16,14 +16,12 @@ using System.Net.Http;
 using System.Net.Http.Headers;
 using System.Linq;
 using Newtonsoft.Json;
-using MindFusion.Common;
 using ZALDETIA.CommonLibrary.Quotation;
 using System.Text.Json.Serialization;
 using System.Text.Json;
 
 using ZALDETIA.CommonLibrary.NameValue;
 using CommonLibrary.Error_Handling.Base_Classes;
-using MindFusion.Common;
 
 // <summary>
 // RemoteDataAccessSQL

@@ -18,7 +18,6 @@ using Xceed.Zip;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 using System.Transactions;
 using System.Runtime.Caching;
-using MindFusion.Common;
 #endregion
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -16,7 +16,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.MessageOfTheDay;
 using Microsoft.SqlServer.Server;
 using Microsoft.Win32;
-using MindFusion.Common;
 using FENMERO.ParadigmSqlRetry;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 

@@ -16,7 +16,6 @@ using System.Net.Http;
 using Newtonsoft.Json;
 using BaseCampIntegrationLibrary;
 using ZALDETIA.StockUnitDataAccess;
-using mom = MindFusion.Common;
 using System.Windows.Forms;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -9,7 +9,6 @@ using ZALDETIA.StockUnitDataAccess;
 using WeltaRia.BusinessLogic;
 using WeltaRia.WebCommon;
 using ZALDETIA.CommonLibrary;
-using MindFusion.Common;
 using ZALDETIA.UpdatePKBusinessLogic;
 using ZALDETIA.CommonLibrary.Scheduling;
 using LogUtility;

@@ -7,7 +7,6 @@ using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using WebServicesCommon;
-using MindFusion.Common;
 using WeltaRia;
 using FENMERO.ParadigmSqlRetry;
 using FENMERO.ParadigmSqlRetry.SqlServer;

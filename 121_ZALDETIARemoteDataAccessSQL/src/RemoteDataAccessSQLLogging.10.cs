@@ -13,7 +13,6 @@ using WeltaRia.WebCommon;
 using ZALDETIA.RemoteDataAccess;
 using ZALDETIA.UpdatePKBusinessLogic;
 using ZALDETIA.User;
-using MindFusion.Common;
 using TaxCodeBilling = ZALDETIA.CommonLibrary.TaxCodeBilling;
 using TaxCodeBillingList = ZALDETIA.CommonLibrary.TaxCodeBillingList;
 using TemplateInfo = ZALDETIA.CommonLibrary.TemplateInfo;

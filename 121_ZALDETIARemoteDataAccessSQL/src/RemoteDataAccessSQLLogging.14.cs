@@ -14,7 +14,6 @@ using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.IDataAccess;
 using ResourceSchedulingClassLibrary;
 using Newtonsoft.Json;
-using MindFusion.Common;
 
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -9,7 +9,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
     using System.Text;
     using Newtonsoft.Json;
     using FENMERO.ParadigmSqlRetry.SqlServer;
-    using MindFusion.Collections.Generic;
 
     public partial class RemoteDataAccessSQL : ZALDETIA.IDataAccess.ARemoteDataAccessSQL
     {

@@ -17,7 +17,6 @@ using ResourceSchedulingDataAccess;
 using ZALDETIA.CommonLibrary.Scheduling;
 #endregion
 
-using MindFusion.Common;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

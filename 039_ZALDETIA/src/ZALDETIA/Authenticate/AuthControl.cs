@@ -363,6 +363,7 @@ namespace ZALDETIA.Authenticate
             // 
             resources.ApplyResources(this.btnCancel, "btnCancel");
             this.btnCancel.Name = "btnCancel";
+            this.btnCancel.Click += new System.EventHandler(this.btnCancel_Click);
             // 
             // AuthControl
             // 

@@ -245,7 +245,7 @@ namespace ZALDETIA.Authenticate
             {
                 switch (_type)
                 {
-                    case ButtonActionTypes.OK:
+                    case ButtonActionTypes.Ok:
                         return System.Windows.Forms.DialogResult.OK;
 
                     case ButtonActionTypes.Cancel:

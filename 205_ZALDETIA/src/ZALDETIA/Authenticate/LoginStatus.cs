@@ -22,5 +22,9 @@ namespace ZALDETIA.Authenticate
 		NeverLoggedIn = 10,
 		ForcedLocalLogin = 11,
 		LocalDatabaseCorrupt = 12,
+		/// <summary>
+		/// Local mode chosen on a machine that has never connected to the server.
+		/// </summary>
+		NoSessionBasedLogin = 13,
 	}
 }

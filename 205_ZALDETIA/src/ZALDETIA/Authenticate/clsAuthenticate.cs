@@ -22,7 +22,6 @@ using WeltaRia.WebCommon;
 using WeltaRia.DaltaRix;
 using ZALDETIA.RemoteDataAccess;
 using ZALDETIA.User;
-using ZALDETIA.WebServicesCommon;
 namespace ZALDETIA.Authenticate
 {
     public class clsAuthenticate	    
@@ -235,8 +234,8 @@ namespace ZALDETIA.Authenticate
 	                Progress.SetText(progress, AuthenticateResources.Strings.ThisMachineNeverConnected);
 	                Progress.SetText(progress, AuthenticateResources.Strings.YouMustLogInToServerOnceBeforeUsingApplication);
 	                // When the user chose local mode the status is NoSessionBasedLogin; after a
-	                // network fallback it is NeverConnect.
-	                status = userin.LocalMode ? LoginStatus.NoSessionBasedLogin : LoginStatus.NeverConnect;
+	                // network fallback it is NeverLoggedIn.
+	                status = userin.LocalMode ? LoginStatus.NoSessionBasedLogin : LoginStatus.NeverLoggedIn;
 	            }
 	            else if (DateTime.Today.Date < LastServerTimeStamp.AddDays(-1).Date)
 	            {
@@ -2285,8 +2284,8 @@ namespace ZALDETIA.Authenticate
 			Guid RetGuid = Guid.Empty;
 			Guid localMID = oDA.GetMID();
 
-			clsMachineInfo mInfo = new clsMachineInfo();
-			MachineInfoFiller.GetComputerSystemInfo(mInfo);
+			AutoloaderLib.Shared.clsMachineInfo mInfo = new AutoloaderLib.Shared.clsMachineInfo();
+			AutoloaderLib.Shared.MachineInfoFiller.GetComputerSystemInfo(mInfo);
 			// String.GetHashCode is not guaranteed to be stable across runtimes or processes, so
 			// this value is only comparable when produced the same way.
 			int _CenterpointDbPathHashCodeString = oDA.CenterpointDatabasePathHashCodeString.GetHashCode();

@@ -1,0 +1,15 @@
+// ErrorConfig: missing from the first commit; written from its caller (ErrorInformation reads the version file's name).
+namespace ZALDETIA.Errorhandler
+{
+	/// <summary>
+	/// Settings of an error report.
+	/// </summary>
+	internal class ErrorConfig
+	{
+		/// <summary>
+		/// Name of the file, in the application's folder, whose third line (else first) gives the version;
+		/// none: the product version.
+		/// </summary>
+		public string VersionInfoFile { get; set; }
+	}
+}
