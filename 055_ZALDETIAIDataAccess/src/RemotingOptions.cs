@@ -94,7 +94,16 @@ namespace ZALDETIA.IDataAccess
         LockedByUser = LockedByCurrentUser,
         LockedByOtherUser = LockedByAnotherUser,
         LockByOrderProcess = LockedForOrderProcessing,
-        QuoteNotFound = NotFound
+        QuoteNotFound = NotFound,
+        // the quote service's lock states
+        Active = LockedForOrderProcessing + 1,
+        NoLock = NotLocked,
+        Customer = Active + 1,
+        Cognitive,
+        InPlace,
+        Processing,
+        Queued,
+        Unknown
     } // End of enum LockReason
 
     /// <summary>

@@ -178,7 +178,7 @@ namespace ZALDETIA.LocalDataAccess
 						{
 							objCommand.Connection = objConn;
 							
-							// CommandText is set only for Access and SqlServer. Any other provider
+							// CommandText is set for Access, SqlServer and SQLite. Any other provider
 							// type reaches ExecuteReader with no command text.
 							switch(this.m_eCenterpointDBType)
 							{
@@ -191,6 +191,9 @@ namespace ZALDETIA.LocalDataAccess
 									// This branch differs from the Access one only in the
 									// parenthesized TOP (1) form.
 									objCommand.CommandText = "SELECT C.ClientName, C.BillCity, C.BillState, C.BillPhone FROM Clients C INNER JOIN (SELECT TOP (1) ClientID FROM UsersToClients WHERE UserID = " + SQLHelper.GetGuidSyntax(this.m_eCenterpointDBType, UserID) + ") UserClient ON UserClient.ClientID = C.ClientID";
+									break;
+								case DataProviderType.SQLite:
+									objCommand.CommandText = "SELECT C.ClientName, C.BillCity, C.BillState, C.BillPhone FROM Clients C INNER JOIN (SELECT ClientID FROM UsersToClients WHERE UserID = " + SQLHelper.GetGuidSyntax(this.m_eCenterpointDBType, UserID) + " LIMIT 1) UserClient ON UserClient.ClientID = C.ClientID";
 									break;
 							}
 

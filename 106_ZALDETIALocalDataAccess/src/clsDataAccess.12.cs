@@ -33,11 +33,15 @@ namespace ZALDETIA.LocalDataAccess
                 // the following method is used to retrieve the next message to be processed in the message queue
 
                 string sSQL = "";
-                // Access accepts only "TOP 1" while the other providers are given "TOP (1)"; both
-                // select one row.
+                // Access accepts only "TOP 1", SQLite takes "LIMIT 1" at the end, and the other
+                // providers are given "TOP (1)"; all select one row.
                 if (m_eCenterpointDBType == DataProviderType.Access)
                 {
                     sSQL = "select top 1 * from MessageQueue where UserID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, gUserID);
+                }
+                else if (m_eCenterpointDBType == DataProviderType.SQLite)
+                {
+                    sSQL = "select * from MessageQueue where UserID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, gUserID);
                 }
                 else
                 {
@@ -46,6 +50,10 @@ namespace ZALDETIA.LocalDataAccess
                 // Only rows flagged for background processing and not yet finished are eligible;
                 // any other flag combination is never returned here.
                 sSQL += " and BackGroundProcessing = 1 and ProcessingFinished = 0 ORDER BY ErrorOccurred, Priority DESC, ReasonForLocalDL DESC, MessageDate";
+                if (m_eCenterpointDBType == DataProviderType.SQLite)
+                {
+                    sSQL += " LIMIT 1";
+                }
 
                 Message oReturn = null;
 
@@ -915,8 +923,8 @@ namespace ZALDETIA.LocalDataAccess
                         return sFieldValue;
                     }
 
-                    // Only Access and SqlCe have a query form. For any other provider sSQL stays
-                    // null, the command fails, and the catch gives an empty string.
+                    // Only Access, SqlCe and SQLite have a query form. For any other provider sSQL
+                    // stays null, the command fails, and the catch gives an empty string.
                     switch (m_eCenterpointDBType)
                     {
                         case DataProviderType.Access:
@@ -924,6 +932,9 @@ namespace ZALDETIA.LocalDataAccess
                             break;
                         case DataProviderType.SqlCe:
                             sSQL = "SELECT TOP (1) " + Field.ToString() + " FROM Clients WHERE ClientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, ClientID);
+                            break;
+                        case DataProviderType.SQLite:
+                            sSQL = "SELECT " + Field.ToString() + " FROM Clients WHERE ClientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, ClientID) + " LIMIT 1";
                             break;
                     }
 
@@ -996,6 +1007,9 @@ namespace ZALDETIA.LocalDataAccess
                         break;
                     case DataProviderType.SqlCe:
                         sSQL = "SELECT TOP (1) ExtraField" + iField.ToString() + " FROM Clients WHERE ClientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, ClientID);
+                        break;
+                    case DataProviderType.SQLite:
+                        sSQL = "SELECT ExtraField" + iField.ToString() + " FROM Clients WHERE ClientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, ClientID) + " LIMIT 1";
                         break;
                 }
 

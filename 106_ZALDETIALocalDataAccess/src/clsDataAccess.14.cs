@@ -311,6 +311,11 @@ namespace ZALDETIA.LocalDataAccess
                                 "where clientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, clientID) + " " +
                                 "order by DefaultShipAddress desc";
                         break;
+                    case DataProviderType.SQLite:
+                        query = "select ClientsShipAddresses.ID from ClientsShipAddresses " +
+                                "where clientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, clientID) + " " +
+                                "order by DefaultShipAddress desc LIMIT 1";
+                        break;
                 }
                 DbCommand command = DBFactory.GetCommand(m_eCenterpointDBType, query, connection);
                 command.CommandType = CommandType.Text;

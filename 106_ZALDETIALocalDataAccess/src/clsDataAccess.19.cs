@@ -660,7 +660,7 @@ public partial class clsDataAccess : ZALDETIA.IDataAccess.IDataAccess
 				text = "SELECT TOP 1 1 FROM (UsersToClients INNER JOIN Users ON Users.UserID = UsersToClients.UserID) INNER JOIN Clients ON Clients.ClientID = UsersToClients.ClientID WHERE Users.UserID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, UserID) + " AND Clients.UseCustomerListPriceCodes IS NOT NULL AND Clients.UseCustomerListPriceCodes = 1";
 				break;
 			case DataProviderType.SQLite:
-				text = "SELECT TOP (1) 1 FROM (UsersToClients INNER JOIN Users ON Users.UserID = UsersToClients.UserID) INNER JOIN Clients ON Clients.ClientID = UsersToClients.ClientID WHERE Users.UserID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, UserID) + " AND Clients.UseCustomerListPriceCodes IS NOT NULL AND Clients.UseCustomerListPriceCodes = 1";
+				text = "SELECT 1 FROM (UsersToClients INNER JOIN Users ON Users.UserID = UsersToClients.UserID) INNER JOIN Clients ON Clients.ClientID = UsersToClients.ClientID WHERE Users.UserID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, UserID) + " AND Clients.UseCustomerListPriceCodes IS NOT NULL AND Clients.UseCustomerListPriceCodes = 1 LIMIT 1";
 				break;
 			}
 			DbCommand command = DBFactory.GetCommand(m_eCenterpointDBType, text, dBConnection);

@@ -514,8 +514,8 @@ namespace ZALDETIA.LocalDataAccess
         {
             Guid clientID = Guid.Empty;
             string sql = null;
-            // SQL Server Compact requires TOP to take its count in parentheses, so each provider
-            // gets its own text. Any other provider type leaves sql null.
+            // SQL Server Compact requires TOP to take its count in parentheses and SQLite takes
+            // LIMIT instead, so each provider gets its own text. Any other provider type leaves sql null.
             switch (m_eCenterpointDBType)
             {
                 case DataProviderType.SqlServer:
@@ -527,6 +527,10 @@ namespace ZALDETIA.LocalDataAccess
                 case DataProviderType.SqlCe:
                     {
                         sql = "select top (1) clientid from UsersToClients where userid = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, userID);
+                    } break;
+                case DataProviderType.SQLite:
+                    {
+                        sql = "select clientid from UsersToClients where userid = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, userID) + " LIMIT 1";
                     } break;
             }
             DbCommand selectCommand = DBFactory.GetCommand(m_eCenterpointDBType, sql, GetDBConnection());

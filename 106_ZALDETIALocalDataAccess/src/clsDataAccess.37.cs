@@ -181,8 +181,8 @@ namespace ZALDETIA.LocalDataAccess
                 DbCommand cmd = null;
                 DbConnection pplusConn = GetDBConnection();
 
-                // Only the two SQL Server providers are handled; any other provider leaves cmd
-                // null, so the next line throws. The two cases differ only in TOP syntax.
+                // Only the two SQL Server providers and SQLite are handled; any other provider leaves
+                // cmd null, so the next line throws. The cases differ only in TOP/LIMIT syntax.
                 switch (m_eCenterpointDBType)
                 {
                     case DataProviderType.SqlServerCE:
@@ -191,6 +191,10 @@ namespace ZALDETIA.LocalDataAccess
 
                     case DataProviderType.SqlServer:
                         cmd = DBFactory.GetCommand(m_eCenterpointDBType, "SELECT TOP (1) 1 FROM ClientsToInstallers WHERE ClientID = '" + gClientID.ToString() + "'", pplusConn);
+                        break;
+
+                    case DataProviderType.SQLite:
+                        cmd = DBFactory.GetCommand(m_eCenterpointDBType, "SELECT 1 FROM ClientsToInstallers WHERE ClientID = '" + gClientID.ToString() + "' LIMIT 1", pplusConn);
                         break;
                 }
                 cmd.CommandType = CommandType.Text;

@@ -710,6 +710,9 @@ namespace ZALDETIA.LocalDataAccess {
                                 case ZALDETIA.CommonLibrary.DataProviderType.SQLServer:
                                     objCommand.CommandText = "SELECT TOP (1) MID,HasMachineCheckFile FROM MachineID";
                                     break;
+                                case ZALDETIA.CommonLibrary.DataProviderType.SQLite:
+                                    objCommand.CommandText = "SELECT MID,HasMachineCheckFile FROM MachineID LIMIT 1";
+                                    break;
                             }
                             try {
 
@@ -725,6 +728,9 @@ namespace ZALDETIA.LocalDataAccess {
                                         break;
                                     case ZALDETIA.CommonLibrary.DataProviderType.SQLServer:
                                         objCommand.CommandText = "SELECT TOP (1) MID FROM MachineID";
+                                        break;
+                                    case ZALDETIA.CommonLibrary.DataProviderType.SQLite:
+                                        objCommand.CommandText = "SELECT MID FROM MachineID LIMIT 1";
                                         break;
                                 }
                                 objReader = objCommand.ExecuteReader();

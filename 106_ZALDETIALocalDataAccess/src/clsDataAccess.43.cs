@@ -651,13 +651,17 @@ namespace ZALDETIA.LocalDataAccess
 
                 if (bFound == false)
                 {
-                    // The two providers take different TOP syntax, so the fallback query is built
+                    // The providers take different TOP/LIMIT syntax, so the fallback query is built
                     // per database type.
                     if (m_eCenterpointDBType == DataProviderType.SqlServer)
                     {
                         // With no ORDER BY, which address counts as the first one depends on the
                         // database.
                         sSQL = "SELECT TOP 1 * FROM ClientsShipAddresses WHERE ClientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, ClientID);
+                    }
+                    else if (m_eCenterpointDBType == DataProviderType.SQLite)
+                    {
+                        sSQL = "SELECT * FROM ClientsShipAddresses WHERE ClientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, ClientID) + " LIMIT 1";
                     }
                     else
                     {
@@ -715,6 +719,10 @@ namespace ZALDETIA.LocalDataAccess
                 if (m_eCenterpointDBType == DataProviderType.SqlServer)
                 {
                     sSQL = "SELECT TOP 1 * FROM ClientsShipAddresses WHERE ID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, ID);
+                }
+                else if (m_eCenterpointDBType == DataProviderType.SQLite)
+                {
+                    sSQL = "SELECT * FROM ClientsShipAddresses WHERE ID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, ID) + " LIMIT 1";
                 }
                 else
                 {

@@ -239,7 +239,8 @@ namespace ZALDETIA.LocalDataAccess
 				sqlDto = new StringBuilder();
 
 
-				//Step 2:  SQL Server CE needs the TOP count in parentheses
+				//Step 2:  SQL Server CE needs the TOP count in parentheses; SQLite takes LIMIT at the end of each SELECT
+				string innerLimit = string.Empty, middleLimit = string.Empty;
 				if (FirstPageForPaging)
 				{
                     switch (m_eCenterpointDBType)
@@ -249,6 +250,10 @@ namespace ZALDETIA.LocalDataAccess
 							break;
 						case DataProviderType.SqlServerCE:
 							sqlDto.Append("SELECT DISTINCT TOP (" + contactsPerPage.ToString() + ")");
+							break;
+						case DataProviderType.SQLite:
+							sqlDto.Append("SELECT DISTINCT");
+							innerLimit = " LIMIT " + contactsPerPage.ToString();
 							break;
 					}
 				}
@@ -267,6 +272,11 @@ namespace ZALDETIA.LocalDataAccess
 								case DataProviderType.SqlServerCE:
 									sqlDto.Append("SELECT * FROM ( SELECT TOP (" + lastPageSize.ToString() + ") * FROM ( SELECT DISTINCT TOP (" + (((currentPage - 1) * contactsPerPage) + contactsPerPage).ToString() + ")");
 									break;
+								case DataProviderType.SQLite:
+									sqlDto.Append("SELECT * FROM ( SELECT * FROM ( SELECT DISTINCT");
+									innerLimit = " LIMIT " + (((currentPage - 1) * contactsPerPage) + contactsPerPage).ToString();
+									middleLimit = " LIMIT " + lastPageSize.ToString();
+									break;
 							}
 						}
 						else
@@ -278,6 +288,11 @@ namespace ZALDETIA.LocalDataAccess
 									break;
 								case DataProviderType.SqlServerCE:
 									sqlDto.Append("SELECT * FROM ( SELECT TOP (" + contactsPerPage.ToString() + ") * FROM ( SELECT DISTINCT TOP (" + (((currentPage - 1) * contactsPerPage) + contactsPerPage).ToString() + ")");
+									break;
+								case DataProviderType.SQLite:
+									sqlDto.Append("SELECT * FROM ( SELECT * FROM ( SELECT DISTINCT");
+									innerLimit = " LIMIT " + (((currentPage - 1) * contactsPerPage) + contactsPerPage).ToString();
+									middleLimit = " LIMIT " + contactsPerPage.ToString();
 									break;
 							}
 						}
@@ -309,6 +324,7 @@ namespace ZALDETIA.LocalDataAccess
 					sqlDto.Append(" ORDER BY ShipLastName");
 				}
 				sqlDto.Append(ascending ? " ASC" : " DESC");
+				sqlDto.Append(innerLimit);
 				if (Paging && !FirstPageForPaging)
 				{
 
@@ -316,12 +332,13 @@ namespace ZALDETIA.LocalDataAccess
 					{
 						sqlDto.Append(" ) subquery ORDER BY " + orderBy);
 						sqlDto.Append(ascending ? " DESC" : " ASC");
+						sqlDto.Append(middleLimit);
 						sqlDto.Append(" ) subquery2 ORDER BY " + orderBy);
 						sqlDto.Append(ascending ? " ASC" : " DESC");
 					}
 					else
 					{
-						sqlDto.Append(" ) subquery ORDER BY ShipLastName DESC ) subquery2 ORDER BY ShipLastName ASC");
+						sqlDto.Append(" ) subquery ORDER BY ShipLastName DESC" + middleLimit + " ) subquery2 ORDER BY ShipLastName ASC");
 					}
 				}
 

@@ -295,7 +295,7 @@ namespace ZALDETIA.LocalDataAccess
                 bIs = false;
                 using (DbCommand dbCmd = DBFactory.GetCommand(m_eCenterpointDBType))
                 {
-                    // Only SqlServer and SqlServerCe get a query here. For any other provider the
+                    // Only SqlServer, SqlServerCe and SQLite get a query here. For any other provider the
                     // command text stays unset, and the reader call that follows depends on how
                     // that provider treats an empty command.
                     switch (m_eCenterpointDBType)
@@ -306,6 +306,10 @@ namespace ZALDETIA.LocalDataAccess
 
                         case DataProviderType.SqlServerCe:
                             dbCmd.CommandText = "SELECT TOP (1) 1 FROM DiscountBuckets WHERE StartDate IS NOT NULL OR EndDate IS NOT NULL";
+                            break;
+
+                        case DataProviderType.SQLite:
+                            dbCmd.CommandText = "SELECT 1 FROM DiscountBuckets WHERE StartDate IS NOT NULL OR EndDate IS NOT NULL LIMIT 1";
                             break;
                     }
 
@@ -331,6 +335,10 @@ namespace ZALDETIA.LocalDataAccess
 
                             case DataProviderType.SqlServerCe:
                                 dbCmd.CommandText = "SELECT TOP (1) 1 FROM Promotions WHERE StartDate IS NOT NULL OR StopDate IS NOT NULL";
+                                break;
+
+                            case DataProviderType.SQLite:
+                                dbCmd.CommandText = "SELECT 1 FROM Promotions WHERE StartDate IS NOT NULL OR StopDate IS NOT NULL LIMIT 1";
                                 break;
                         }
 

@@ -370,13 +370,18 @@ namespace ZALDETIA.LocalDataAccess
       switch (m_eCenterpointDBType)
       {
         case DataProviderType.SqlServer:
-          // A negative limit removes TOP. SQL Server Compact needs the count in parentheses. Any
-          // other provider leaves selectClause null, so the statement starts with no SELECT
-          // keyword.
+          // A negative limit removes TOP. SQL Server Compact needs the count in parentheses and
+          // SQLite takes LIMIT at the end. Any other provider leaves selectClause null, so the
+          // statement starts with no SELECT keyword.
           selectClause = numberOfQuotesLimit < 0 ? "Select" : "Select Top " + numberOfQuotesLimit.ToString();
           break;
         case DataProviderType.SqlServerCe:
           selectClause = numberOfQuotesLimit < 0 ? "Select" : "Select Top (" + numberOfQuotesLimit.ToString() + ")";
+          break;
+        case DataProviderType.SQLite:
+          selectClause = "Select";
+          if (numberOfQuotesLimit >= 0)
+            recentQuoteWhereClause += " LIMIT " + numberOfQuotesLimit.ToString();
           break;
       }
 

@@ -220,8 +220,8 @@ namespace ZALDETIA.LocalDataAccess
 
                 string theCommandString = string.Empty;
 
-                // Only Access and LocalSQLServer get a SELECT prefix; for any other provider the
-                // text starts at WHERE and the command will fail.
+                // Only Access, LocalSQLServer and SQLite get a SELECT prefix; for any other provider
+                // the text starts at WHERE and the command will fail.
                 switch (currentDBType)
                 {
                     case DataProviderType.Access:
@@ -230,10 +230,13 @@ namespace ZALDETIA.LocalDataAccess
                     case DataProviderType.LocalSQLServer:
                         theCommandString = "SELECT TOP (1) 1 FROM Versions INNER JOIN Configurators ON Versions.ConfiguratorID = Configurators.ConfiguratorID ";
                         break;
+                    case DataProviderType.SQLite:
+                        theCommandString = "SELECT 1 FROM Versions INNER JOIN Configurators ON Versions.ConfiguratorID = Configurators.ConfiguratorID ";
+                        break;
                 }
 
                 theCommandString += "WHERE Configurators.ConfiguratorType = " + Convert.ToInt32(configuratorType).ToString() +
-                    " AND Versions.PKVersion = " + pkVersion.ToString();
+                    " AND Versions.PKVersion = " + pkVersion.ToString() + (currentDBType == DataProviderType.SQLite ? " LIMIT 1" : "");
 
                 using (DbCommand oCmd = DBFactory.GetCommand(currentDBType, theCommandString, oConn))
                 {
@@ -908,12 +911,14 @@ namespace ZALDETIA.LocalDataAccess
             if (!string.IsNullOrWhiteSpace(databaseLocation) && !string.IsNullOrWhiteSpace(code))
             {
                 DataProviderType currentDBType = DBFactory.GetDataProviderType(databaseLocation);
-                // SQL Server Compact needs TOP with parentheses; other providers get the bare
-                // form.
-                string sql = "SELECT TOP " + (currentDBType == DataProviderType.LocalSQLServer ? "(1)" : "1") +
+                // SQL Server Compact needs TOP with parentheses, SQLite takes LIMIT at the end;
+                // other providers get the bare form.
+                string sql = (currentDBType == DataProviderType.SQLite ? "SELECT" : "SELECT TOP " + (currentDBType == DataProviderType.LocalSQLServer ? "(1)" : "1")) +
                     " * FROM LeadTimeCodes WHERE [Code] = @Code";
                 if (codeType.HasValue)
                     sql += " AND [Type] = @Type";
+                if (currentDBType == DataProviderType.SQLite)
+                    sql += " LIMIT 1";
 
                 using (DbConnection oConn = DBFactory.GetConnection(currentDBType, DBFactory.GetConnectionString(currentDBType, databaseLocation, DBFactory.GetPassword(currentDBType, databaseLocation))))
                 {

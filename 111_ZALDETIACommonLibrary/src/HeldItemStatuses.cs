@@ -3,6 +3,7 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum HeldItemStatuses
     {
-        None = 0
+        None = 0,
+        COMPLETED = 1
     }
 }

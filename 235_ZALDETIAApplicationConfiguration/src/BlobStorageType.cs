@@ -7,6 +7,7 @@ namespace ZALDETIA.ApplicationConfiguration
 		/// </summary>
 		NotSpecified = 0,
 
-		Azure
+		Azure,
+		AzureBlobStorage = Azure
 	}
 }

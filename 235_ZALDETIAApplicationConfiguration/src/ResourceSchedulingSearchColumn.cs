@@ -39,6 +39,7 @@ namespace ZALDETIA.ApplicationConfiguration
         CompletedTouchTime = 32,
         ManufacturingStatus = 33,
         ProductWeight = 34,
-        DateRequested = 35
+        DateRequested = 35,
+        PurchasedParts = HasPurchasedParts
     }
 }

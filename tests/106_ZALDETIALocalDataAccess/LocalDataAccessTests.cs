@@ -2,6 +2,7 @@ using System;
 using System.IO;
 using Xunit;
 using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.LocalDataAccess;
 
@@ -36,6 +37,22 @@ namespace Suite.Tests
             Assert.Equal(quote.QuotationID, info.QuoteID);
             Assert.Equal("Kitchen windows", info.QuoteName);
             Assert.Contains(quote.QuotationID, lda.GetUserRecentQuoteIDs(lda.UserID));
+            lda.Dispose();
+            Directory.Delete(folder, true);
+        }
+
+        [Fact]
+        public void GetNextMessage_ReadsTheHighestRankedSavedMessage()
+        {
+            clsDataAccess lda = CreateLocalDataAccess(out string folder);
+            Message older = new Message { UserID = lda.UserID, MessageID = Guid.NewGuid(), MessageName = "old", MessageText = "<a />", MessageDate = DateTime.Now.AddHours(-1), BackGroundProcessing = true };
+            Message urgent = new Message { UserID = lda.UserID, MessageID = Guid.NewGuid(), MessageName = "urgent", MessageText = "<b />", MessageDate = DateTime.Now, BackGroundProcessing = true, ReasonForLocalDL = 2 };
+
+            Assert.True(lda.SaveMessages(new System.Collections.Generic.List<Message> { older, urgent }));
+
+            Message next = lda.GetNextMessage();
+            Assert.Equal(urgent.MessageID, next.MessageID);
+            Assert.Equal("urgent", next.MessageName);
             lda.Dispose();
             Directory.Delete(folder, true);
         }

@@ -9,6 +9,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Installable,
 		IsInstallaLine,
 		InstallableAlternate,
-		NotSet
+		NotSet,
+		Subcontract
 	}
 }

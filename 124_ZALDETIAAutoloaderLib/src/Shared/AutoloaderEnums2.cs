@@ -249,8 +249,7 @@ namespace ZALDETIA.AutoloaderLib.Shared
 		Other,
 		Centerpoint,
 		Calnovio,
-		Trackpoint,
-		ManagerPro
+		Trackpoint
 	}
 
 	/// <summary>
