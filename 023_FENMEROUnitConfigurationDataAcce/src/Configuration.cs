@@ -27,7 +27,10 @@ namespace FENMERO.UnitConfigurationDataAccess
 			public enum ProviderTypes
 			{
 				NotSpecified = 0,
-				Azure
+				Azure,
+				Disk,
+				// no blob store: the unit configurations stay in the SQL database
+				Sql = NotSpecified
 			}
 
 			public BlobConfiguration(ProviderTypes type, string location, string token, string key)

@@ -18,6 +18,7 @@ namespace FENMERO.UnitConfigurationDataAccess
         Native = 0,
         XML = 1,
         NoPreference = 2,
+        ZippedNative = Native,
     }
 
 }

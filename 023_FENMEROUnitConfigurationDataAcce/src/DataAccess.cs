@@ -26,7 +26,7 @@ namespace FENMERO.UnitConfigurationDataAccess
 		{
 			_loggingAction = loggingAction;
 			SqlDataAccess = new DataAccessSql(sqlConfiguration);
-			BlobDataAccess = new DataAccessAzureBlob(new Configuration.BlobConfiguration(configuration.StorageType, configuration.StorageLocation, configuration.Token, configuration.UnitConfigurationKey));
+			BlobDataAccess = new DataAccessAzureBlob(new Configuration.BlobConfiguration((Configuration.BlobConfiguration.ProviderTypes)configuration.StorageType, configuration.StorageLocation, configuration.Token, configuration.UnitConfigurationKey));
 		}
 
 
@@ -96,7 +96,7 @@ namespace FENMERO.UnitConfigurationDataAccess
 				if(data != null)
 					return data;
 			}
-			HistoryServiceConfiguration hsConfig = new HistoryServiceConfiguration(SqlDataAccess.ConnectionString);
+			HistoryServiceConfiguration hsConfig = new HistoryServiceConfiguration(null, SqlDataAccess.ConnectionString);
 			HistoryService hs = new HistoryService(hsConfig);
 			return hs.LoadAttributeHistoryXml(lineitemMasterId, hashCode, checkDigit, conn, trans);
 		}

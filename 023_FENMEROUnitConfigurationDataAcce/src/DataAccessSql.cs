@@ -1,13 +1,10 @@
 using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;
-using FENMERO.UnitConfigurationSecondaryStorage;
 using System.Data;
 using System.Linq;
 using ZALDETIA.CommonLibrary.Hashing;
-using FENMERO.CommonLibrary;
 using System.Threading.Tasks;
-using ZALDETIA.CommonLibrary.Data;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
 namespace FENMERO.UnitConfigurationDataAccess
@@ -116,7 +113,7 @@ namespace FENMERO.UnitConfigurationDataAccess
 		/// <param name="loadFromSecondaryStorage">Delegate which provides access to secondary storage when enabled.</param>
 		/// <returns>An awaitable task with the unit configuration details found in the database for the given lineitemmaster.</returns>
 		public async Task<UnitConfigurationResult> ObtainUnitConfigurationAsync(Guid lineItemMasterId,
-																				Func<String, Int32, byte[]> loadFromSecondaryStorage)
+																				Func<String, Int32, byte[]> loadFromSecondaryStorage = null)
 		{
 			// Content is taken from the first of these that has a value: the shared hash store,
 			// then the compressed column, then the XML column.
@@ -200,7 +197,7 @@ namespace FENMERO.UnitConfigurationDataAccess
 		/// </summary>
 		/// <param name="lineItemMasterId">The lineitemmasterid in question.</param>
 		/// <returns>The unit configuration details found in the database for the given lineitemmaster.</returns>
-		public UnitConfigurationResult ObtainUnitConfiguration(Guid lineItemMasterId, Func<String, Int32, byte[]> loadFromSecondaryStorage)
+		public UnitConfigurationResult ObtainUnitConfiguration(Guid lineItemMasterId, Func<String, Int32, byte[]> loadFromSecondaryStorage = null)
 		{
 			// Synchronous twin of ObtainUnitConfigurationAsync; the same load order and precedence
 			// apply.

@@ -6,9 +6,6 @@ using Azure.Core;
 using Azure.Storage.Blobs;
 using Azure.Storage.Blobs.Models;
 
-using ZALDETIA.CommonLibrary.CommonUtils;
-using History;
-using History.HistoryDataAccess;
 
 namespace FENMERO.UnitConfigurationDataAccess
 {

@@ -2,9 +2,7 @@ using System;
 using System.Runtime.Remoting.Messaging;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.CommonUtils;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.FileAccess;
 
 namespace FENMERO.UnitConfigurationDataAccess
 {
@@ -16,7 +14,7 @@ namespace FENMERO.UnitConfigurationDataAccess
             _dataAccess =
                 new DataAccess(new Configuration(new Configuration.SqlConfiguration(_configuration.ConnectionString),
                                                  new Configuration.BlobConfiguration(
-                                                     configuration.UnitConfigurationProvider,
+                                                     (Configuration.BlobConfiguration.ProviderTypes)configuration.UnitConfigurationProvider,
                                                      configuration.UnitConfigurationLocation,
                                                      configuration.UnitConfigurationToken,
                                                      configuration.UnitConfigurationKey)));

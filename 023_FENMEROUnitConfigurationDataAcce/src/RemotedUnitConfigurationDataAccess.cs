@@ -1,10 +1,7 @@
 using System;
 using System.Runtime.Remoting.Messaging;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.CommonUtils;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.ContractSalesApp.CommonLibraries.XMLTools;
-using ZALDETIA.CommonLibrary.FileAccess;
 using ZALDETIA.ApplicationConfiguration;
 
 namespace FENMERO.UnitConfigurationDataAccess

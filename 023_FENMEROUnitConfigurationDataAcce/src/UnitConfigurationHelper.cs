@@ -69,9 +69,9 @@ namespace FENMERO.UnitConfigurationDataAccess
                         // An ID list, when supplied, takes precedence over LineItemMaster as the
                         // repair reference.
                         if (oLIDList != null)
-                            UnitConfigurationXML = UnitConfigHash.FixUnitConfig(oLIDList, sZippedUnitConfigXML, ref sEvaluationErrorMessage, ref StringModified);
+                            UnitConfigurationXML = UnitConfigHash.FixUnitConfig(oLIDList, sZippedUnitConfigXML, ref sEvaluationErrorMessage, out StringModified);
                         else
-                            UnitConfigurationXML = UnitConfigHash.FixUnitConfig(LineItemMaster, sZippedUnitConfigXML, ref sEvaluationErrorMessage, ref StringModified, bEnablePOFunctionality, LoadForCanceledLines);
+                            UnitConfigurationXML = UnitConfigHash.FixUnitConfig(LineItemMaster, sZippedUnitConfigXML, ref sEvaluationErrorMessage, out StringModified, bEnablePOFunctionality, LoadForCanceledLines);
 
 						// Repair errors are recorded on LineItemMaster even when the ID list was
 						// the reference.

@@ -4,12 +4,9 @@ using System.Collections.Generic;
 using WeltaRia.WebCommon;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Security;
-using ZALDETIA.CommonLibrary.BusinessWidgets;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.Configuration;
 using ZALDETIA.User;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.Security;
 using System.Linq;
 
 namespace ZALDETIA.UserManagement

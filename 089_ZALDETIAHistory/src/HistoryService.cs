@@ -1,12 +1,10 @@
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.SQLServer;
 using WeltaRia.WebCommon;
 using System;
 using System.Threading.Tasks;
 using System.Data.SqlClient;
-using ZALDETIA.CommonLibrary.Diagnostics;
 
 namespace ZALDETIA.History
 {
@@ -36,7 +34,7 @@ namespace ZALDETIA.History
         /// </summary>
         public void SaveQuoteHistoryXML(System.Guid quoteID, string quoteHistoryXML, SqlConnection sqlConnection, SqlTransaction sqlTransaction)
         {
-            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.AzureBlobStorage)
+            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.Azure)
             {
                 _azureBlobDataAccess.SaveQuoteHistoryXML(quoteID, quoteHistoryXML);
             }
@@ -77,7 +75,7 @@ namespace ZALDETIA.History
         public async Task<string> GetQuoteHistoryDetailAsync(System.Guid quoteId, System.Guid historyDetailId)
         {
             var history = string.Empty;
-            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.AzureBlobStorage)
+            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.Azure)
             {
                 history = await _azureBlobDataAccess.GetHistoryDetailAsync(historyDetailId, HistoryDataType.QuoteDetail);
             }
@@ -93,7 +91,7 @@ namespace ZALDETIA.History
         public byte[] GetQuoteHistoryXMLComp(Guid quoteId, SqlConnection conn, SqlTransaction trans)
         {
             byte[] historyBytes = null;
-            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.AzureBlobStorage)
+            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.Azure)
             {
                 historyBytes = _azureBlobDataAccess.GetQuoteHistoryXMLComp(quoteId);
             }
@@ -112,7 +110,7 @@ namespace ZALDETIA.History
         public HistoryEntryList LoadQuoteHistory(Guid quoteId)
         {
             var result = _dataAccess.LoadQuoteHistory(quoteId);
-            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.AzureBlobStorage)
+            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.Azure)
             {
                 _azureBlobDataAccess.LoadHistoryDetailData(result, HistoryDataType.QuoteDetail);
             }
@@ -121,7 +119,7 @@ namespace ZALDETIA.History
         public async Task<HistoryEntryList> LoadQuoteHistoryAsync(Guid quoteId)
         {
             var result = await _dataAccess.LoadQuoteHistoryAsync(quoteId);
-            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.AzureBlobStorage)
+            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.Azure)
             {
                 _azureBlobDataAccess.LoadHistoryDetailData(result, HistoryDataType.QuoteDetail);
             }
@@ -133,7 +131,7 @@ namespace ZALDETIA.History
         {
 
                 var result = _dataAccess.LoadLineItemMasterHistory(quoteID, majorNumber);
-                if (_config.StorageType == ApplicationConfiguration.BlobStorageType.AzureBlobStorage)
+                if (_config.StorageType == ApplicationConfiguration.BlobStorageType.Azure)
                 {
                     _azureBlobDataAccess.LoadHistoryDetailData(result, HistoryDataType.LineItemMasterDetail);
                 }
@@ -144,7 +142,7 @@ namespace ZALDETIA.History
         public System.Byte[] GetLineItemMasterHistoryXMLComp(System.Guid lineItemMasterID, SqlConnection conn, SqlTransaction trans)
         {
             byte[] historyBytes = null;
-            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.AzureBlobStorage)
+            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.Azure)
             {
                 historyBytes = _azureBlobDataAccess.GetLineItemMasterHistoryXMLComp(lineItemMasterID);
             }
@@ -157,7 +155,7 @@ namespace ZALDETIA.History
 
         public void SaveLineItemMasterHistoryXML(System.Guid lineItemMasterID, string lineItemMasterHistoryXML, SqlConnection sqlConnection, SqlTransaction sqlTransaction)
         {
-            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.AzureBlobStorage)
+            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.Azure)
             {
                 _azureBlobDataAccess.SaveLineItemMasterHistoryXML(lineItemMasterID, lineItemMasterHistoryXML);
             }
@@ -182,7 +180,7 @@ namespace ZALDETIA.History
         public HistoryEntryList LoadLineItemHistory(System.Guid QuoteID, int majorNumber, int minorNumber)
         {
             var result = _dataAccess.LoadLineItemHistory(QuoteID, majorNumber, minorNumber);
-            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.AzureBlobStorage)
+            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.Azure)
             {
                 _azureBlobDataAccess.LoadHistoryDetailData(result, HistoryDataType.LineItemDetail);
             }
@@ -199,7 +197,7 @@ namespace ZALDETIA.History
         public async Task<string> GetLineItemMasterHistoryDetailAsync(Guid lineItemMasterId, Guid historyDetailId)
         {
             var history = string.Empty;
-            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.AzureBlobStorage)
+            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.Azure)
             {
                 history = await _azureBlobDataAccess.GetHistoryDetailAsync(historyDetailId, HistoryDataType.LineItemMasterDetail);
             }
@@ -218,7 +216,7 @@ namespace ZALDETIA.History
         public async Task<string> GetLineItemHistoryDetailAsync(Guid lineItemId, Guid historyDetailId)
         {
             var history = string.Empty;
-            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.AzureBlobStorage)
+            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.Azure)
             {
                 history = await _azureBlobDataAccess.GetHistoryDetailAsync(historyDetailId, HistoryDataType.LineItemDetail);
             }
@@ -259,7 +257,7 @@ namespace ZALDETIA.History
         /// </summary>
         private void SaveHistoryDetailData(HistoryEntry he, HistoryDataType historyType)
         {
-            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.AzureBlobStorage && he.HistoryEntryDetailHeaderList.Count > 0)
+            if (_config.StorageType == ApplicationConfiguration.BlobStorageType.Azure && he.HistoryEntryDetailHeaderList.Count > 0)
             {
                 he.DetailFK = _azureBlobDataAccess.SaveHistoryDetailData(he, historyType);
             }

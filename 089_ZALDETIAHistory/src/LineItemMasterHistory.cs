@@ -2,8 +2,7 @@ using ZALDETIA.CommonLibrary;
 using System;
 using System.Xml;
 using System.Text;
-using Paradigm.WebServices.Logging;
-using ZALDETIA.CommonLibrary.Configuration;
+
 
 namespace ZALDETIA.History
 {

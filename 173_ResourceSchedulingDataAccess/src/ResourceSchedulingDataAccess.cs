@@ -390,7 +390,7 @@ namespace ResourceSchedulingDataAccess
                                 (m_oConfig.ConfirmationProcess == true && m_oConfig.UpdateShipDatesOnAppointmentConfirm == false))
                             {
                                 //If this is a real appointment, then alter the ship date
-                                if (oAppointment.Type == AppointmentType.ServiceAppointment)
+                                if (oAppointment.Type != AppointmentType.AdHoc)
                                 {
                                     UpdatePlannedShipDates(oQuote.QuoteID);
                                 }
@@ -1163,7 +1163,7 @@ namespace ResourceSchedulingDataAccess
                     // Non-service appointments and appointments whose Id is not an integer, such
                     // as ones not yet saved, get an empty ServiceInformation with no database
                     // call.
-                    if ((Appointment.Type == AppointmentType.NonServiceAppointment) || !int.TryParse(Appointment.Id, out appointmentID))
+                    if ((Appointment.Type == AppointmentType.AdHoc) || !int.TryParse(Appointment.Id, out appointmentID))
                     {
                         return ServiceInfo;
                     }
@@ -1338,32 +1338,32 @@ namespace ResourceSchedulingDataAccess
 
                         if (searchParameters.QuoteApptStatus != null)
                         {
-                            if (searchParameters.QuoteApptStatus.Value == ResourceSchedulingClassLibrary.AppointmentSearchFilter.QuoteAppointmentStatus.Completed)
+                            if (searchParameters.QuoteApptStatus.Value == ResourceSchedulingClassLibrary.AppointmentSearchFilter.QuoteAppointmentStatus.HasAnyCompletedAppointments)
                             {
 
                                 strWhere.AppendLine("AND LD.CompletedTime > 0 ");
                             }
-                            else if (searchParameters.QuoteApptStatus.Value == ResourceSchedulingClassLibrary.AppointmentSearchFilter.QuoteAppointmentStatus.NotCompleted)
+                            else if (searchParameters.QuoteApptStatus.Value == ResourceSchedulingClassLibrary.AppointmentSearchFilter.QuoteAppointmentStatus.HasAppointmentsRemaining)
                             {
                                 strWhere.AppendLine("AND (LD.CompletedTime = 0 OR LD.ScheduledTime > 0) ");
                             }
-                            else if (searchParameters.QuoteApptStatus.Value == ResourceSchedulingClassLibrary.AppointmentSearchFilter.QuoteAppointmentStatus.NotScheduled)
+                            else if (searchParameters.QuoteApptStatus.Value == ResourceSchedulingClassLibrary.AppointmentSearchFilter.QuoteAppointmentStatus.HasNoCompletedAppointments)
                             {
                                 strWhere.AppendLine("AND LD.CompletedTime = 0 ");
                             }
-                            else if (searchParameters.QuoteApptStatus.Value == ResourceSchedulingClassLibrary.AppointmentSearchFilter.QuoteAppointmentStatus.NotScheduledAndCompletedNotScheduled)
+                            else if (searchParameters.QuoteApptStatus.Value == ResourceSchedulingClassLibrary.AppointmentSearchFilter.QuoteAppointmentStatus.HasOnlyCompletedAppointments)
                             {
                                 strWhere.AppendLine("AND LD.CompletedTime > 0 AND LD.ScheduledTime = 0 ");
                             }
-                            else if (searchParameters.QuoteApptStatus.Value == ResourceSchedulingClassLibrary.AppointmentSearchFilter.QuoteAppointmentStatus.Scheduled)
+                            else if (searchParameters.QuoteApptStatus.Value == ResourceSchedulingClassLibrary.AppointmentSearchFilter.QuoteAppointmentStatus.HasUnscheduledAppointments)
                             {
                                 strWhere.AppendLine("AND ((LD.ScheduledTime + LD.CompletedTime <= 0) OR UnscheduledHeldItems > 0) ");
                             }
-                            else if (searchParameters.QuoteApptStatus.Value == ResourceSchedulingClassLibrary.AppointmentSearchFilter.QuoteAppointmentStatus.ScheduledNotCompleted)
+                            else if (searchParameters.QuoteApptStatus.Value == ResourceSchedulingClassLibrary.AppointmentSearchFilter.QuoteAppointmentStatus.NoAppointmentsScheduled)
                             {
                                 strWhere.AppendLine("AND ScheduledTime = 0 AND CompletedTime = 0 ");
                             }
-                            else if (searchParameters.QuoteApptStatus.Value == ResourceSchedulingClassLibrary.AppointmentSearchFilter.QuoteAppointmentStatus.ConfirmationNeeded)
+                            else if (searchParameters.QuoteApptStatus.Value == ResourceSchedulingClassLibrary.AppointmentSearchFilter.QuoteAppointmentStatus.UnconfirmedAppointments)
                             {
                                 strWhere.AppendLine("AND LD.NeedsConfirmation = 1 ");
                             }
@@ -1684,7 +1684,7 @@ namespace ResourceSchedulingDataAccess
                         {
                             if (m_oConfig.ViewSetupSettings != null)
                             {
-                                bool includePurchasedParts = m_oConfig.ViewSetupSettings.Any(ViewSetupSetting => ViewSetupSetting.SearchColumn.Value == (int)ResourceSchedulingSearchColumn.PurchasedParts);
+                                bool includePurchasedParts = m_oConfig.ViewSetupSettings.Any(ViewSetupSetting => ViewSetupSetting.SearchColumn.Value == (int)ResourceSchedulingSearchColumn.HasPurchasedParts);
 
                                 if (includePurchasedParts)
                                 {

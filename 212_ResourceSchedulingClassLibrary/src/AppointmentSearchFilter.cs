@@ -19,15 +19,7 @@ namespace ResourceSchedulingClassLibrary
             HasOnlyCompletedAppointments,
             HasNoCompletedAppointments,
             HasAnyCompletedAppointments,
-            UnconfirmedAppointments,
-            // the names the scheduling data access gives the same filters (matched by the SQL each adds)
-            Completed = HasAnyCompletedAppointments,
-            NotCompleted = HasAppointmentsRemaining,
-            NotScheduled = HasNoCompletedAppointments,
-            NotScheduledAndCompletedNotScheduled = HasOnlyCompletedAppointments,
-            Scheduled = HasUnscheduledAppointments,
-            ScheduledNotCompleted = NoAppointmentsScheduled,
-            ConfirmationNeeded = UnconfirmedAppointments
+            UnconfirmedAppointments
         }
         #endregion
 

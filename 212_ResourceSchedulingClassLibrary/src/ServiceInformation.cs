@@ -21,9 +21,6 @@ namespace ResourceSchedulingClassLibrary
     Return,
     HeldItems,
     SiteMeasurement,
-    // the two-type names the scheduling data access uses
-    NonServiceAppointment = AdHoc,
-    ServiceAppointment = Install,
   }
 
   /// <summary>

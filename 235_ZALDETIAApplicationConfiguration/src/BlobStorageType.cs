@@ -7,7 +7,6 @@ namespace ZALDETIA.ApplicationConfiguration
 		/// </summary>
 		NotSpecified = 0,
 
-		Azure,
-		AzureBlobStorage = Azure
+		Azure
 	}
 }

@@ -39,7 +39,6 @@ namespace ZALDETIA.ApplicationConfiguration
         CompletedTouchTime = 32,
         ManufacturingStatus = 33,
         ProductWeight = 34,
-        DateRequested = 35,
-        PurchasedParts = HasPurchasedParts
+        DateRequested = 35
     }
 }
