@@ -4,7 +4,7 @@ using System.IO;
 
 namespace WeltaRia.WebCommon
 {
-    internal static class AdoNetHelper
+    public static class AdoNetHelper
     {
         public static byte[] SerializeDataSet(DataSet dataSet)
         {

@@ -591,7 +591,7 @@ namespace ZALDETIA.RemoteDataAccess
 			{
 				// The PDF starting value is overwritten by the out parameter. It only satisfies
 				// definite assignment.
-				sParadigmPlus.FaxDataTypes faxType = sParadigmPlus.FaxDataTypes.PDF;
+				FaxDataTypes faxType = FaxDataTypes.PDF;
 				ret = pd.GetFaxDataType(out faxType);
 				// The sParadigmPlus value is assigned straight to the local FaxDataTypes, so the
 				// two enums must stay assignable.
@@ -641,7 +641,7 @@ namespace ZALDETIA.RemoteDataAccess
                 this.ZipBinaryDataChunkNSaveToServer(ref remoteFaxQueueBytesIDList, zipData, pd,
                                                      "Uploading Fax Report", 
                                                      FaxQueueData.ID,
-                                                     sQuote.CompressedMessagesNQuotesTables.FaxReport);
+                                                     CompressedMessagesNQuotesTables.FaxReport);
               
                 // The queue record is saved only when the upload produced chunk IDs. Otherwise ret
                 // keeps the value GetQuoteService set.

@@ -49,7 +49,7 @@ namespace ZALDETIA.RemoteDataAccess
 			{
 				long[] tag = null;
 				this.ZipBinaryDataChunkNSaveToServer(ref tag, supportData, service, "Uploading Support Information",
-					System.Guid.NewGuid(), sQuote.CompressedMessagesNQuotesTables.SupportInfo);
+					System.Guid.NewGuid(), CompressedMessagesNQuotesTables.SupportInfo);
 			}
 
 			return rv;

@@ -393,11 +393,11 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetQuoteService(out query, out quoteProviderVersion, out returnCode))
             {
                 // Process the specified quotes
-                ZALDETIA.RemoteDataAccess.sQuote.QuoteInfo[] quoteInfoArray = new ZALDETIA.RemoteDataAccess.sQuote.QuoteInfo[0];
+                ZALDETIA.IDataAccess.QuoteInfo[] quoteInfoArray = new ZALDETIA.IDataAccess.QuoteInfo[0];
                 returnCode = query.AddToRestoreQuoteQueue(quoteIDs.ToArray(), userID, machineID, ref quoteInfoArray, ref errorMessage);
 
                 // Convert to a list of our own QuoteInfo objects (to eliminate dependencies on the service object) and then return to the caller
-                foreach (ZALDETIA.RemoteDataAccess.sQuote.QuoteInfo quoteInfoItem in quoteInfoArray)
+                foreach (ZALDETIA.IDataAccess.QuoteInfo quoteInfoItem in quoteInfoArray)
                 {
                     ZALDETIA.IDataAccess.QuoteInfo quoteInfo = new ZALDETIA.IDataAccess.QuoteInfo();
                     quoteInfo.QuoteID = quoteInfoItem.QuoteID;

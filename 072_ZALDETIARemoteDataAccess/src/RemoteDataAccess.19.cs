@@ -263,9 +263,8 @@ namespace ZALDETIA.RemoteDataAccess
                     //  then we will use the debug application path so that versioning will always work off the fenmero app versions...
                     string dll = System.Reflection.Assembly.GetAssembly(typeof(ZALDETIA.RemoteDataAccess.RemoteDataAccess)).Location;
                     // This keeps the folder that holds this assembly, cutting off at the last
-                    // backslash. A path with no backslash would make LastIndexOf return -1 and
-                    // Substring throw.
-                    executablePath = dll.Substring(0, dll.LastIndexOf("\\"));
+                    // directory separator (a backslash on Windows).
+                    executablePath = dll.Substring(0, dll.LastIndexOf(System.IO.Path.DirectorySeparatorChar));
                     // The local version file is looked for next to the assembly. If it is missing,
                     // DebugAppPath is used instead, when one is configured.
                     if (!System.IO.File.Exists(executablePath + "\\FENMERO_App.ver"))

@@ -1031,7 +1031,7 @@ namespace ZALDETIA.RemoteDataAccess
 
                         if (valExists)
                         {
-                            PreferencesGlobalChanges newPrefsGC = new PreferencesGlobalChanges();
+                            ZALDETIA.CommonLibrary.PreferencesGlobalChanges newPrefsGC = new ZALDETIA.CommonLibrary.PreferencesGlobalChanges();
                             newPrefsGC.ConfiguratorID = configIDs[i];
                             newPrefsGC.Preferences = components;
                             newPrefsGC.GlobalChanges = globalChangesString;

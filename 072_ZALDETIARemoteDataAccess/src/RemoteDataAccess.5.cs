@@ -251,11 +251,11 @@ namespace ZALDETIA.RemoteDataAccess
                             // call, because a comparison with null is false.
                             if (serverVersion < 10)
                             {
-                                rc = qs.InitializeQuotePackage8(out newlocks, oUser.UserID, oUser.MachineID, QuoteID, ref sErrorXML, alLineItems, QuoteDrawingSerialization, UnitConfigurationSerialization, HashCodeList.GetSerialization(), appConfig.RoundPricesBeforeStoring, appConfig.PercentRoundingPrecision);
+                                rc = qs.InitializeQuotePackage8(ref newlocks, oUser.UserID, oUser.MachineID, QuoteID, ref sErrorXML, alLineItems, QuoteDrawingSerialization, UnitConfigurationSerialization, HashCodeList.GetSerialization(), appConfig.RoundPricesBeforeStoring, appConfig.PercentRoundingPrecision);
                             }
                             else
                             {
-                                rc = qs.InitializeQuotePackage9(out newlocks, oUser.UserID, oUser.MachineID, QuoteID, ref sErrorXML, LoadAllLines, alLineItems, QuoteDrawingSerialization, UnitConfigurationSerialization, HashCodeList.GetSerialization(), appConfig.RoundPricesBeforeStoring, appConfig.PercentRoundingPrecision);
+                                rc = qs.InitializeQuotePackage9(ref newlocks, oUser.UserID, oUser.MachineID, QuoteID, ref sErrorXML, LoadAllLines, alLineItems, QuoteDrawingSerialization, UnitConfigurationSerialization, HashCodeList.GetSerialization(), appConfig.RoundPricesBeforeStoring, appConfig.PercentRoundingPrecision);
                             }
 
                             if (ChunkMaxCount != null && newlocks != null)
@@ -915,7 +915,7 @@ namespace ZALDETIA.RemoteDataAccess
                         DowngradeQuoteToUseDefaultEncodingIfAppropriate(serverVersion, oQuote);
                         
                         long[] newlocks = null;
-                        if (ZipQuoteChunkNSaveToServer(out newlocks, oQuote, qs, serverVersion))
+                        if (ZipQuoteChunkNSaveToServer(ref newlocks, oQuote, qs, serverVersion))
                         {
                             LineItemMasterChunkIDList liChunkids = new LineItemMasterChunkIDList();
                             ZipLineItemsChunkNSaveToServer(liChunkids, oQuote, alHashCodes, qs, serverVersion);

@@ -37,7 +37,7 @@ namespace ZALDETIA.RemoteDataAccess
                     // version still sends the call.
                     if (version < 2)
                         return WeltaRia.WebCommon.ReturnCodes.FAILURE_DUPLICATE_KEY;
-                    WeltaRia.WebCommon.AddLockInputParams lockParams = new AddLockInputParams { Type = oLock.Type, AcquiredDate = oLock.AcquiredDate, UserID = oLock.UserID, UserName = oLock.UserName, LockToRecords = oLock.LockToRecords };
+                    AddLockInputParams lockParams = new AddLockInputParams { Type = oLock.Type, AcquiredDate = oLock.AcquiredDate, UserID = oLock.UserID, UserName = oLock.UserName, LockToRecords = oLock.LockToRecords };
                     string msg;
                     ret = oServices.AddLock(lockParams.GetSerialization(), out msg);
                     // The new lock ID is copied back onto the caller's object only when the
@@ -45,7 +45,7 @@ namespace ZALDETIA.RemoteDataAccess
                     // whatever the return code.
                     if (!string.IsNullOrEmpty(msg))
                     {
-                        var lockResult = new WeltaRia.WebCommon.AddLockOutputParams();
+                        var lockResult = new AddLockOutputParams();
                         lockResult.LoadSerialization(msg);
                         oLock.ID = lockResult.ID;
                     }
@@ -403,7 +403,7 @@ namespace ZALDETIA.RemoteDataAccess
             ZALDETIA.RemoteDataAccess.sQuote.QuoteService quoteService;
             int? version;
             int? pkgervice;
-            var tpe = ZALDETIA.RemoteDataAccess.sQuote.PKTypes.General;
+            var tpe = ZALDETIA.CommonLibrary.PKTypes.General;
             // The quote service is preferred when it reports version 13 or later. A null version
             // compares false, so an unknown version falls through to the autoloader.
             if (this.GetQuoteService(out quoteService, out pkgervice, out ret) && pkgervice >= 13)

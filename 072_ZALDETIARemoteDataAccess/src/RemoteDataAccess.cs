@@ -501,7 +501,7 @@ namespace ZALDETIA.RemoteDataAccess
 
         private WebCommon.ReturnCodes FillGroups(ref GroupList oA, Guid UserID, string Password)
         {
-            Proxy.Group[] _Groups = null;
+            CommonLibrary.Group[] _Groups = null;
             CommonLibrary.Group oAnnounce;
             WebCommon.ReturnCodes retCode;
             Proxy.SecureServices oS;
@@ -513,7 +513,7 @@ namespace ZALDETIA.RemoteDataAccess
                     retCode = oS.GetUserGroups(ref _Groups, UserID, Password);
                     if (retCode == WebCommon.ReturnCodes.SUCCESS)
                     {
-                        foreach (Proxy.Group _Group in _Groups)
+                        foreach (CommonLibrary.Group _Group in _Groups)
                         {
                             oAnnounce = new CommonLibrary.Group();
                             oAnnounce.Description = _Group.Description;

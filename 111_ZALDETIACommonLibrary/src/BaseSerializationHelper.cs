@@ -295,6 +295,21 @@ namespace ZALDETIA.CommonLibrary
         }
 
         /// <summary>
+        /// The list of LoadSerialization above for any simple item type (Guid, int, string, ...): each child's text
+        /// converted to T.
+        /// </summary>
+        public static List<T> LoadSerialization<T>(string xml)
+        {
+            System.ComponentModel.TypeConverter converter = System.ComponentModel.TypeDescriptor.GetConverter(typeof(T));
+            List<T> Output = new List<T>();
+            XmlDocument doc = new XmlDocument();
+            doc.LoadXml(xml);
+            foreach (XmlNode childNode in doc.DocumentElement.ChildNodes)
+                Output.Add((T)converter.ConvertFromInvariantString(childNode.InnerText));
+            return Output;
+        }
+
+        /// <summary>
         /// Children that do not parse as integers are skipped without error, so the result can be
         /// shorter than the XML list.
         /// </summary>

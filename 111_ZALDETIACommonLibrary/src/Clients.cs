@@ -69,6 +69,10 @@ namespace ZALDETIA.CommonLibrary
 		public string Email { get; set; }
 		public int markupType { get; set; }
 		public string TaxID { get; set; }
+		/// <summary>
+		/// How many ExtraField1..n a client carries (the length of ExtraFields).
+		/// </summary>
+		public const int NumberOfExtraFields = 25;
 		public string[] ExtraFields { get; set; }
 		public string ExtraFieldLarge { get; set; }
 		public int ClientTaxCodeID { get; set; }

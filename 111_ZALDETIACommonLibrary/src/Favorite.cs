@@ -8,7 +8,26 @@ namespace ZALDETIA.CommonLibrary
 {
     public class Favorite
     {
+        [System.Xml.Serialization.XmlIgnore]
         public clsLineItemMaster LineItemMaster { get; set; }
+        /// <summary>
+        /// The line item in its own XML, as the favorite's serialization carries it.
+        /// </summary>
+        public string LineItemMasterSerialization
+        {
+            get { return LineItemMaster == null ? null : LineItemMaster.GetSerialization(); }
+            set
+            {
+                LineItemMaster = null;
+                if (!string.IsNullOrEmpty(value))
+                {
+                    System.Xml.XmlDocument doc = new System.Xml.XmlDocument();
+                    doc.LoadXml(value);
+                    LineItemMaster = new clsLineItemMaster();
+                    LineItemMaster.LoadSerialization(doc.DocumentElement);
+                }
+            }
+        }
         public int ImageWidth { get; set; }
         public int ImageHeight { get; set; }
         public int FavoriteID { get; set; }
@@ -24,5 +43,15 @@ namespace ZALDETIA.CommonLibrary
         public string UnitDrawingHashCode { get; set; }
         public int UnitDrawingHashCheckDigit { get; set; }
         public FavoriteActions UserAction { get; set; }
+
+        public string GetSerialization()
+        {
+            return WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this);
+        }
+
+        public void LoadSerialization(string xml)
+        {
+            WeltaRia.WebCommon.XmlPropertySerialization.LoadInto(xml, this);
+        }
     }
 }

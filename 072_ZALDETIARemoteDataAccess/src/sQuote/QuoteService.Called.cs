@@ -540,6 +540,16 @@ namespace ZALDETIA.RemoteDataAccess.sQuote {
         }
 
         [System.Web.Services.Protocols.SoapHeader("ZALDETIASoapHeaderValue", Direction = System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
+        [System.Web.Services.Protocols.SoapDocumentMethod("http://tempuri.org/ImportLineItem", RequestNamespace = "http://tempuri.org/", ResponseNamespace = "http://tempuri.org/", Use = System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle = System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
+        public ReturnCodes ImportLineItem(ref string LIMSerialization, ZALDETIA.RemoteDataAccess.ImportLineTypes eImportLineType, string sImportCriteria, ref string sReturnMessage)
+        {
+            object[] results = this.Invoke("ImportLineItem", new object[] {LIMSerialization, eImportLineType, sImportCriteria, sReturnMessage});
+            LIMSerialization = ((string)(results[1]));
+            sReturnMessage = ((string)(results[2]));
+            return ((ReturnCodes)(results[0]));
+        }
+
+        [System.Web.Services.Protocols.SoapHeader("ZALDETIASoapHeaderValue", Direction = System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethod("http://tempuri.org/IsAlive", RequestNamespace = "http://tempuri.org/", ResponseNamespace = "http://tempuri.org/", Use = System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle = System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
         public bool IsAlive()
         {

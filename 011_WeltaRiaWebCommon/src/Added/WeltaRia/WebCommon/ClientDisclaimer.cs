@@ -10,5 +10,10 @@ namespace WeltaRia.WebCommon
         public string Title { get; set; } = string.Empty;
         public bool IsDefault { get; set; }
         public string Disclaimer { get; set; } = string.Empty;
+
+        public string GetSerialization()
+        {
+            return XmlPropertySerialization.GetSerialization(this);
+        }
     }
 }

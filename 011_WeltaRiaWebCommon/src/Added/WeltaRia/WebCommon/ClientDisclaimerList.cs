@@ -5,5 +5,16 @@ namespace WeltaRia.WebCommon
 {
     public class ClientDisclaimerList : List<ClientDisclaimer>
     {
+
+        /// <summary>
+        /// The list as the server sends it (XML of the items' properties).
+        /// </summary>
+        public void LoadSerialization(string xml)
+        {
+            Clear();
+            List<ClientDisclaimer> items = XmlPropertySerialization.LoadSerialization<List<ClientDisclaimer>>(xml);
+            if (items != null)
+                AddRange(items);
+        }
     }
 }

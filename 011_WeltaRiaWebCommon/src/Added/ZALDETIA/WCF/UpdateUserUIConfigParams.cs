@@ -20,5 +20,10 @@ namespace ZALDETIA.WCF
                 return BrandingLevel.User;
             return clientID.HasValue ? BrandingLevel.Client : BrandingLevel.Enterprise;
         }
+
+        public void LoadSerialization(string xml)
+        {
+            WeltaRia.WebCommon.XmlPropertySerialization.LoadInto(xml, this);
+        }
     }
 }

@@ -14,5 +14,15 @@ namespace ZALDETIA.WCF
         public string Description { get; set; } = string.Empty;
         public Guid UserID { get; set; }
         public List<Guid> Groups { get; set; } = new List<Guid>();
+
+        /// <summary>
+        /// Fills list with the presentations the XML holds (as the server sends them).
+        /// </summary>
+        public static void LoadListFromSerialization(List<WBCPresentation> list, string xml)
+        {
+            List<WBCPresentation> presentations = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<WBCPresentation>>(xml);
+            if (presentations != null)
+                list.AddRange(presentations);
+        }
     }
 }

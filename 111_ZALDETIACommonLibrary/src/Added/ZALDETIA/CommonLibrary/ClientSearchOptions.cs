@@ -3,5 +3,10 @@ namespace ZALDETIA.CommonLibrary
 {
     public class ClientSearchOptions
     {
+
+        public string GetSerialization()
+        {
+            return WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this);
+        }
     }
 }

@@ -5,5 +5,16 @@ namespace ZALDETIA.CommonLibrary
 {
     public class DealerVendorLoginSyncList : List<DealerVendorLoginSync>
     {
+
+        /// <summary>
+        /// The list as the server sends it (XML of the items' properties).
+        /// </summary>
+        public void LoadSerialization(string xml)
+        {
+            Clear();
+            List<DealerVendorLoginSync> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<DealerVendorLoginSync>>(xml);
+            if (items != null)
+                AddRange(items);
+        }
     }
 }

@@ -5,5 +5,16 @@ namespace ZALDETIA.CommonLibrary
 {
     public class ExcludedDatesList : List<ExcludedDates>
     {
+
+        /// <summary>
+        /// The list as the server sends it (XML of the items' properties).
+        /// </summary>
+        public void LoadSerialization(string xml)
+        {
+            Clear();
+            List<ExcludedDates> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<ExcludedDates>>(xml);
+            if (items != null)
+                AddRange(items);
+        }
     }
 }

@@ -5,5 +5,21 @@ namespace ZALDETIA.CommonLibrary
 {
     public class Favorites : List<Favorite>
     {
+
+        /// <summary>
+        /// The list as the server sends it (XML of the items' properties).
+        /// </summary>
+        public void LoadSerialization(string xml)
+        {
+            Clear();
+            List<Favorite> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<Favorite>>(xml);
+            if (items != null)
+                AddRange(items);
+        }
+
+        public string GetSerialization()
+        {
+            return WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(new List<Favorite>(this));
+        }
     }
 }

@@ -5,5 +5,16 @@ namespace ZALDETIA.CommonLibrary
 {
     public class ReportAssociations : List<ReportAssociation>
     {
+
+        /// <summary>
+        /// The list as the server sends it (XML of the items' properties).
+        /// </summary>
+        public void LoadSerialization(string xml)
+        {
+            Clear();
+            List<ReportAssociation> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<ReportAssociation>>(xml);
+            if (items != null)
+                AddRange(items);
+        }
     }
 }

@@ -3,5 +3,15 @@ namespace ZALDETIA.CommonLibrary
 {
     public class Workflow
     {
+
+        public string GetSerialization()
+        {
+            return WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this);
+        }
+
+        public void LoadSerialization(string xml)
+        {
+            WeltaRia.WebCommon.XmlPropertySerialization.LoadInto(xml, this);
+        }
     }
 }

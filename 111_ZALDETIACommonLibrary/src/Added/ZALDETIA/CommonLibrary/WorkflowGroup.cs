@@ -8,5 +8,15 @@ namespace ZALDETIA.CommonLibrary
         public string SecuritySetting { get; set; } = string.Empty;
         public int ColorInteger { get; set; }
         public string Description { get; set; } = string.Empty;
+
+        public string GetSerialization()
+        {
+            return WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this);
+        }
+
+        public void LoadSerialization(string xml)
+        {
+            WeltaRia.WebCommon.XmlPropertySerialization.LoadInto(xml, this);
+        }
     }
 }

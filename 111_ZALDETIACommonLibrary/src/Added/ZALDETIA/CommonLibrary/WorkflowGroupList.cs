@@ -5,5 +5,16 @@ namespace ZALDETIA.CommonLibrary
 {
     public class WorkflowGroupList : List<WorkflowGroup>
     {
+
+        /// <summary>
+        /// The list as the server sends it (XML of the items' properties).
+        /// </summary>
+        public void LoadSerialization(string xml)
+        {
+            Clear();
+            List<WorkflowGroup> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<WorkflowGroup>>(xml);
+            if (items != null)
+                AddRange(items);
+        }
     }
 }

@@ -5,5 +5,16 @@ namespace ZALDETIA.CommonLibrary
 {
     public class WorkflowGrpList : List<WorkflowGrp>
     {
+
+        /// <summary>
+        /// The list as the server sends it (XML of the items' properties).
+        /// </summary>
+        public void LoadSerialization(string xml)
+        {
+            Clear();
+            List<WorkflowGrp> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<WorkflowGrp>>(xml);
+            if (items != null)
+                AddRange(items);
+        }
     }
 }

@@ -5,5 +5,16 @@ namespace ZALDETIA.CommonLibrary
 {
     public class WorkflowInfoList : List<WorkflowInfo>
     {
+
+        /// <summary>
+        /// The list as the server sends it (XML of the items' properties).
+        /// </summary>
+        public void LoadSerialization(string xml)
+        {
+            Clear();
+            List<WorkflowInfo> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<WorkflowInfo>>(xml);
+            if (items != null)
+                AddRange(items);
+        }
     }
 }

@@ -5,5 +5,16 @@ namespace ZALDETIA.CommonLibrary
 {
     public class WorkflowList : List<Workflow>
     {
+
+        /// <summary>
+        /// The list as the server sends it (XML of the items' properties).
+        /// </summary>
+        public void LoadSerialization(string xml)
+        {
+            Clear();
+            List<Workflow> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<Workflow>>(xml);
+            if (items != null)
+                AddRange(items);
+        }
     }
 }

@@ -5,5 +5,16 @@ namespace ZALDETIA.CommonLibrary
 {
     public class WorkflowStatusList : List<WorkflowStatus>
     {
+
+        /// <summary>
+        /// The list as the server sends it (XML of the items' properties).
+        /// </summary>
+        public void LoadSerialization(string xml)
+        {
+            Clear();
+            List<WorkflowStatus> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<WorkflowStatus>>(xml);
+            if (items != null)
+                AddRange(items);
+        }
     }
 }

@@ -16,5 +16,16 @@ namespace ZALDETIA.CommonLibrary.ABTesting
             definition = Contains(code) ? this[code] : null;
             return definition != null;
         }
+
+        /// <summary>
+        /// The definitions as the server sends them (XML of their properties).
+        /// </summary>
+        public static ABTestDefinitionCollection LoadSerialization(string xml)
+        {
+            ABTestDefinitionCollection tests = new ABTestDefinitionCollection();
+            foreach (ABTestDefinition definition in WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<ABTestDefinition>>(xml) ?? new System.Collections.Generic.List<ABTestDefinition>())
+                tests.Add(definition);
+            return tests;
+        }
     }
 }

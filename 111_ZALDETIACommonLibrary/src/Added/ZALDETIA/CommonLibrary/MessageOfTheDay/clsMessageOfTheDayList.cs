@@ -5,5 +5,16 @@ namespace ZALDETIA.CommonLibrary.MessageOfTheDay
 {
     public class clsMessageOfTheDayList : List<clsMessageOfTheDay>
     {
+
+        /// <summary>
+        /// The list as the server sends it (XML of the items' properties).
+        /// </summary>
+        public void LoadSerialization(string xml)
+        {
+            Clear();
+            List<clsMessageOfTheDay> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<clsMessageOfTheDay>>(xml);
+            if (items != null)
+                AddRange(items);
+        }
     }
 }

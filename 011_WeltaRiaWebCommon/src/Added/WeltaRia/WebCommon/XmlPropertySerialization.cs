@@ -1,0 +1,44 @@
+// XmlPropertySerialization: the XML form (public properties) in which the client and the server exchange the lists and
+// settings objects written this session whose serialization the first commit lacks (072's RemoteDataAccess calls).
+using System.IO;
+using System.Text;
+using System.Xml;
+using System.Xml.Serialization;
+
+namespace WeltaRia.WebCommon
+{
+    public static class XmlPropertySerialization
+    {
+        public static string GetSerialization<T>(T data)
+        {
+            StringBuilder sb = new StringBuilder();
+            using (XmlWriter writer = XmlWriter.Create(sb, new XmlWriterSettings { Indent = true, OmitXmlDeclaration = true }))
+                new XmlSerializer(typeof(T)).Serialize(writer, data);
+            return sb.ToString();
+        }
+
+        /// <summary>
+        /// The object that GetSerialization wrote; null for an empty string.
+        /// </summary>
+        public static T LoadSerialization<T>(string xml) where T : class
+        {
+            if (string.IsNullOrEmpty(xml))
+                return null;
+            using (StringReader reader = new StringReader(xml))
+                return (T)new XmlSerializer(typeof(T)).Deserialize(reader);
+        }
+
+        /// <summary>
+        /// Copies the public read/write properties of the object the XML holds onto target.
+        /// </summary>
+        public static void LoadInto<T>(string xml, T target) where T : class
+        {
+            T loaded = LoadSerialization<T>(xml);
+            if (loaded == null)
+                return;
+            foreach (System.Reflection.PropertyInfo property in typeof(T).GetProperties())
+                if (property.CanWrite && property.CanRead && property.GetIndexParameters().Length == 0)
+                    property.SetValue(target, property.GetValue(loaded));
+        }
+    }
+}

@@ -1,0 +1,25 @@
+// PKVersionInfoList / PKVersionInfo: missing from the first commit; written from their callers (072's FillServerPKInfo
+// loads the server's package versions of a configurator; 019 sorts them by Version).
+using System;
+using System.Collections.Generic;
+
+namespace ZALDETIA.CommonLibrary
+{
+    public class PKVersionInfo
+    {
+        public Guid ConfiguratorID { get; set; }
+        public int Version { get; set; }
+        public string Comment { get; set; }
+    }
+
+    public class PKVersionInfoList : List<PKVersionInfo>
+    {
+        public void LoadSerialization(string xml)
+        {
+            Clear();
+            List<PKVersionInfo> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<PKVersionInfo>>(xml);
+            if (items != null)
+                AddRange(items);
+        }
+    }
+}
