@@ -20,5 +20,9 @@ namespace WeltaRia.WebCommon
         public DateTime PreferencesLastUpdated;
         [DataMember]
         public DateTime GlobalChangesLastUpdated;
+        [DataMember]
+        public string GlobalChangesSeries;
+        [DataMember]
+        public DateTime GlobalChangesSeriesLastUpdated;
     }
 }

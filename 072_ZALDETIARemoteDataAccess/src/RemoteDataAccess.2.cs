@@ -1031,7 +1031,7 @@ namespace ZALDETIA.RemoteDataAccess
 
                         if (valExists)
                         {
-                            ZALDETIA.CommonLibrary.PreferencesGlobalChanges newPrefsGC = new ZALDETIA.CommonLibrary.PreferencesGlobalChanges();
+                            PreferencesGlobalChanges newPrefsGC = new PreferencesGlobalChanges();
                             newPrefsGC.ConfiguratorID = configIDs[i];
                             newPrefsGC.Preferences = components;
                             newPrefsGC.GlobalChanges = globalChangesString;

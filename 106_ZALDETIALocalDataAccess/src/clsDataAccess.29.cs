@@ -9,6 +9,7 @@ using ZALDETIA.IDataAccess;
 using System.Collections;
 using System.Collections.Generic;
 using ZALDETIA.CommonLibrary;
+using PreferencesGlobalChanges = WeltaRia.WebCommon.PreferencesGlobalChanges;
 using Ionic.Zip;
 using System.Windows.Forms;
 
