@@ -212,10 +212,10 @@ namespace WeltaRia.DaltaRix
                         bRet = ProcessLeadTime(m, ref RefreshLineItemControl);
                         break;
                     case "certifypending":
-                        bRet = ProcessQuoteChangeStatus(m, QuoteStatus.CertifyPending);
+                        bRet = ProcessQuoteChangeStatus(m, QuoteStatus.PendingCertification);
                         break;
                     case "bookingpending":
-                        bRet = ProcessQuoteChangeStatus(m, QuoteStatus.BookingPending);
+                        bRet = ProcessQuoteChangeStatus(m, QuoteStatus.PendingBooked);
                         break;
                     case "certify":
                         bRet = ProcessCertify(m);
@@ -233,7 +233,7 @@ namespace WeltaRia.DaltaRix
                         bRet = oMDA.UpdateMessage(m);
                         break;
                     case "orderpending":
-                        bRet = ProcessQuoteChangeStatus(m, QuoteStatus.OrderPending);
+                        bRet = ProcessQuoteChangeStatus(m, QuoteStatus.PendingOrder);
                         break;
                     case "errormessage":
                         bRet = ProcessErrorMessage(m);
@@ -849,7 +849,7 @@ namespace WeltaRia.DaltaRix
                         // The update is applied only while the quote is still BookingPending.
                         // Otherwise the message is treated as stale: it succeeds, and
                         // bStatusChanged forces deletion so the user is not shown it.
-                        if (oMDA.GetQuoteStatus(gQuoteID) == QuoteStatus.BookingPending)
+                        if (oMDA.GetQuoteStatus(gQuoteID) == QuoteStatus.PendingBooked)
                             bRet = UpdateQuote(updatedatabase, gQuoteID, format, false, ref bStatusChanged);    //Fix for TT # 3912
                         else
                         {
@@ -931,7 +931,7 @@ namespace WeltaRia.DaltaRix
                         // any other status makes the message stale and deletes it unshown.
                         switch (oMDA.GetQuoteStatus(gQuoteID))
                         {
-                            case QuoteStatus.CertifyPending:
+                            case QuoteStatus.PendingCertification:
                             case QuoteStatus.OrderReview:
                             case QuoteStatus.UnCertifyPending:
                                 bRet = UpdateQuote(updatedatabase, gQuoteID, format, false, ref bStatusChanged);    //Fix for TT # 3912
@@ -1193,9 +1193,9 @@ namespace WeltaRia.DaltaRix
                                     // keeps the message so it is processed again later.
                                     // MessageSkipped is set too, but callers only read it when the
                                     // result is true.
-                                    if (localDataAccess.GetQuoteBackgroundProcess(QuoteID, ref gProcessID,
-                                        ref OpenTransactionCount)
-                                        != CommonLibrary.QueueBackgroundProcess.NoProcess)
+                                    if (localDataAccess.GetQuoteBackgroundProcess(QuoteID, out gProcessID,
+                                        out OpenTransactionCount)
+                                        != ZALDETIA.CommonLibrary.QueueBackgroundProcess.None)
                                     {
                                         MessageSkipped = true;
                                         return false;
@@ -1445,11 +1445,11 @@ namespace WeltaRia.DaltaRix
                 if (m_oLocalDataAccess == null)
                     return false;
                 //Reset Error Flags for the quotes that have an error, set them to Save on Local Server
-                CenterpointView oView = this.m_oLocalDataAccess.GetDefaultCenterpointView(CenterpointViewTypes.Project, 0);
+                CenterpointView oView = this.m_oLocalDataAccess.GetDefaultCenterpointView(CenterpointViewTypes.ProjectGrid, 0);
                 // -1 and gUserID are passed straight to LoadQuoteDisplayInfo. Only quotes whose
                 // error flag is not QuoteErrorNone are kept, and the query runs again on each
                 // Count, Any and foreach.
-                var oErroredQuotes = (from oQuote in m_oLocalDataAccess.LoadQuoteDisplayInfo(oView.GetDisplayFieldMetaData(), -1, gUserID) where oQuote.QuoteError != QuoteErrorFlags.QuoteErrorNone select oQuote);
+                var oErroredQuotes = (from oQuote in m_oLocalDataAccess.LoadQuoteDisplayInfo(oView.GetDisplayFieldMetaData(), -1, gUserID) where oQuote.QuoteError != QuoteErrors.None select oQuote);
                 if (oErroredQuotes.Count() == 0)
                     WriteMessage("RetryErroredQuotes: No Errored Quotes found.");
                 else if (oErroredQuotes.Any(oQuoteInfo => this.m_oLocalDataAccess.QuoteIsLocked(oQuoteInfo.QuoteID)))
@@ -1477,7 +1477,7 @@ namespace WeltaRia.DaltaRix
                                     m_oLocalDataAccess.ClearQuoteError(oQuote.QuoteID);
                                     // Clearing the error and setting SaveOnLocalServer puts the
                                     // quote back for another background save.
-                                    m_oLocalDataAccess.UpdateQuoteDirtyBit(oQuote.QuoteID, CommonLibrary.Quotation.LocalQuoteDirtyBit.SaveOnLocalServer);
+                                    m_oLocalDataAccess.UpdateQuoteDirtyBit(oQuote.QuoteID, ZALDETIA.CommonLibrary.Quotation.LocalQuoteDirtyBit.SaveOnLocalServer);
                                     WriteMessage(String.Format("RetryErroredQuotes: Quote: {0}: Cleared errors and Saved on BackGround Thread.", oQuote.QuoteName));
                                 }
                                 else

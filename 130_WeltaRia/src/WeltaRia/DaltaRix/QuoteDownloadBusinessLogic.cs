@@ -1,9 +1,7 @@
 using System;
 using System.Collections.Generic;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.Log;
 using ZALDETIA.User;
-using ZALDETIA.Network;
 using ZALDETIA.LocalDataAccess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
@@ -264,7 +262,7 @@ namespace WeltaRia.DaltaRix
             {
                 if (allowInheritLock)
                 {
-                    if (m_oGeneralDataAccess.LockQuoteOrContinueLock(quoteID, m_gLockID, ref acquiredLock) == false)
+                    if (m_oGeneralDataAccess.LockQuoteOrContinueLock(quoteID, m_gLockID, out acquiredLock) == false)
                     {
                         return OkToDownloadReturnCodes.WaitAndRetry;
                     }
@@ -293,7 +291,7 @@ namespace WeltaRia.DaltaRix
             //Determine if BG process operating on quote, if so, skip
             int iQueueStatus = 0;
             Guid gMachineID = Guid.Empty;
-            if (checkBackgroundProcess && m_oGeneralDataAccess.GetQuoteBackgroundProcess(quoteID, ref gMachineID, ref iQueueStatus) != QueueBackgroundProcess.NoProcess)
+            if (checkBackgroundProcess && m_oGeneralDataAccess.GetQuoteBackgroundProcess(quoteID, out gMachineID, out iQueueStatus) != QueueBackgroundProcess.None)
             {
                 return OkToDownloadReturnCodes.SkipMessage;
             }
@@ -321,7 +319,7 @@ namespace WeltaRia.DaltaRix
             ReturnCodes retcode = GetQuoteFromServer(quoteID, forceDownloadAllLines, progressCallback, noLines, out quote, out serverHashCodes, out strErrorXML);
             switch (retcode)
             {
-                case ReturnCodes.OperationCanceled:
+                case ReturnCodes.Canceled:
                     break;
                 case ReturnCodes.SUCCESS:
                     if (progressCallback != null && progressCallback.Canceled)
@@ -433,7 +431,7 @@ namespace WeltaRia.DaltaRix
 
                 if (progressCallback != null && progressCallback.Canceled)
                 {
-                    return ReturnCodes.OperationCanceled;
+                    return ReturnCodes.Canceled;
                 }
                 ReturnCodes returnCode = m_oRemoteDataAccess.GetQuoteFromServerUdatesOnly(quoteID, 
                     ref quote, ref errorXML, lineMasterIDList.ToArray(), strDrawingHashCodes, 
@@ -441,7 +439,7 @@ namespace WeltaRia.DaltaRix
 
                 if (progressCallback != null && progressCallback.Canceled)
                 {
-                    return ReturnCodes.OperationCanceled;
+                    return ReturnCodes.Canceled;
                 }
                 //Since this method is now being used to return new drawings as well as updates to existing QDs
                 // we must be sure to load the new Drawing objects into the quote
@@ -462,7 +460,7 @@ namespace WeltaRia.DaltaRix
             //May be a new user to us, so if he won't be in our local database...get him
             if (m_oLocalDataAccess.UserExists(tagPIT.gUserID) == false)
             {
-                User.clsUser user = new User.clsUser();
+                ZALDETIA.User.clsUser user = new ZALDETIA.User.clsUser();
                 user.UserID = tagPIT.gUserID;
                 ReturnCodes retCode = m_oRemoteDataAccess.GetUser(ref user);
                 switch (retCode)
@@ -471,7 +469,7 @@ namespace WeltaRia.DaltaRix
                         //Save user to local database
                         m_oLocalDataAccess.AddUser(user);
                         break;
-                    case ReturnCodes.INVALID_USER_ID:
+                    case ReturnCodes.BadUserID:
                         //Set tagPIT.gUserID to m_gUserID so we don't try to set the PIT with a user ID
                         // that doesn't exists in our local database- the method SaveDownLoadedQuote() would 
                         // throw an exception if we did.  In the rare event that a user would be deleted on

@@ -60,7 +60,7 @@ namespace WeltaRia.DaltaRix
 			string bankroll = string.Format(IxnoLin.Strings.UploadQuoteFailed, appConfig.SystemNameRetailQuoteSingularCaps);
 			try
 			{
-				m_oLocalDataAccess.GetQuoteNameAndNumber(quoteID, out quoteNumber, out quoteName);
+				m_oLocalDataAccess.GetQuoteNameAndNumber(quoteID, ref quoteName, ref quoteNumber);
 				QueueBackgroundProcess queueBackgroundProcess = m_oLocalDataAccess.GetQuoteBackgroundProcess(quoteID, out quoteBackgroundProcessUserId, out quoteBackgroundProcessDirtyBit);
 				// Nothing is queued and the quote is no longer dirty, so there is nothing to
 				// upload. This counts as success, and the upload count is left alone.
@@ -86,7 +86,7 @@ namespace WeltaRia.DaltaRix
                 // Else we could throw network may not be available exceptions
                 string strQuoteErrorDetails = string.Empty;
                 bool internalCanNotLoadQuoteFile = false;
-                clsQuotation oQuote = m_oLocalDataAccess.LoadQuote(quoteID, true, false, true, out internalCanNotLoadQuoteFile);
+                clsQuotation oQuote = m_oLocalDataAccess.LoadQuote(quoteID, true, false, true, ref internalCanNotLoadQuoteFile);
                 // pone 115
                 // offline quote message problem
                 if (oQuote == null)
@@ -120,7 +120,7 @@ namespace WeltaRia.DaltaRix
 
 				// Get the date the server believes the quote was last updated.
                 DateTime serverQuoteUpdatedDateTime = DateTime.MinValue;
-                if (localRemoteDataAccess.GetQuoteLastUpdated(oQuote.QuotationID, out serverQuoteUpdatedDateTime) != w.ReturnCodes.Success)
+                if (localRemoteDataAccess.GetQuoteLastUpdated(oQuote.QuotationID, ref serverQuoteUpdatedDateTime) != w.ReturnCodes.Success)
                 {
                     // POSMESSAGE
                     msg = string.Format(IxnoLin.Strings.UploadQuoteFailedUnableToGetTheQuotesLastModifiedTimestampFromTheServer, appConfig.SystemNameRetailQuotePlural);
@@ -231,7 +231,7 @@ namespace WeltaRia.DaltaRix
 				LineItemMasterHashCodeList hashCodeCollection = new LineItemMasterHashCodeList();
 
                 // POSMESSAGE
-                localRemoteDataAccess.DoGetHashCodesForLineItemMasters(out hashCodeCollection, m_oUser.MachineID, m_oUser.UserID, oQuote.QuotationID);
+                localRemoteDataAccess.DoGetHashCodesForLineItemMasters(ref hashCodeCollection, m_oUser.MachineID, m_oUser.UserID, oQuote.QuotationID);
 
 				// Only the Order queue places an order. A dirty quote with no queue entry, or any
 				// other queue value, is saved to the server.
@@ -245,7 +245,7 @@ namespace WeltaRia.DaltaRix
 				}
 
 				// Determine if this was a template to be uploaded.
-				if (result == true && oQuote.Status == QuoteStatus.Template)
+				if (result == true && oQuote.Status == QuoteStatus.QuoteTemplate)
 				{
 					clsTemplate oTemplateToStoreOnServer = new clsTemplate();
 					oTemplateToStoreOnServer = m_oLocalDataAccess.GetTemplateByQuoteID(quoteID);
@@ -302,7 +302,7 @@ namespace WeltaRia.DaltaRix
                 cacheLastUpdate = m_oLocalDataAccess.QuoteCacheOptions.GetCacheLastUpdateTime(g);
 
                 // do a remote call to get the last modify time
-                this.m_oRemoteDataAccess.GetQuoteLastUpdated(g, out serverLastModifyTime);
+                this.m_oRemoteDataAccess.GetQuoteLastUpdated(g, ref serverLastModifyTime);
             }
 
             //Task 02547 In this step, check to see if there are any recent updates from the server for this quote.
@@ -332,7 +332,7 @@ namespace WeltaRia.DaltaRix
 
 			string strQuoteErrorDetails = string.Empty;
 			string msg = string.Format(IxnoLin.Strings.UploadQuoteFailed, appConfig.SystemNameRetailQuoteSingularCaps);
-            w.ReturnCodes e = this.m_oRemoteDataAccess.SaveQuote(oQuote, out responseMessage, alHashCodes, false);
+            w.ReturnCodes e = this.m_oRemoteDataAccess.SaveQuote(oQuote, ref responseMessage, alHashCodes, false);
 
 			switch (e)
 			{
@@ -366,7 +366,7 @@ namespace WeltaRia.DaltaRix
 						oQuote.LastServerUpdate = oQD.LastServerUpdate;
 						// When caching is active the quote is left marked for a cache update
 						// instead of clean.
-						LocalQuoteDirtyBit valNewDirtyBit = appConfig.AllowDataCaching && m_oLocalDataAccess.QuoteCacheOptions.Enabled ? LocalQuoteDirtyBit.DirtyForCacheUpdate : LocalQuoteDirtyBit.Clean;
+						LocalQuoteDirtyBit valNewDirtyBit = appConfig.AllowDataCaching && m_oLocalDataAccess.QuoteCacheOptions.Enabled ? LocalQuoteDirtyBit.UploadToCache : LocalQuoteDirtyBit.Clean;
 						// During log off the quote is written with AddSmartQuote under the quote's
 						// PIT user instead of EditQuote.
 						if (calledDuringLogOff)
@@ -430,13 +430,13 @@ namespace WeltaRia.DaltaRix
 			string bankroll = string.Format(IxnoLin.Strings.UploadQuoteFailed, appConfig.SystemNameRetailQuoteSingularCaps);
 			try
 			{
-				this.m_oLocalDataAccess.GetQuoteNameAndNumber(quoteID, out quoteNumber, out quoteName);
+				this.m_oLocalDataAccess.GetQuoteNameAndNumber(quoteID, ref quoteName, ref quoteNumber);
                 
                 //Else we could throw network may not be available exceptions
                 // POSMESSAGE
                 string strQuoteErrorDetails = string.Empty;
                 bool internalCanNotLoadQuoteFile = false;
-                clsQuotation oQuote = m_oLocalDataAccess.LoadQuote(quoteID, true, false, true, out internalCanNotLoadQuoteFile);
+                clsQuotation oQuote = m_oLocalDataAccess.LoadQuote(quoteID, true, false, true, ref internalCanNotLoadQuoteFile);
                 // pone 115
                 // offline quote message problem
                 if (oQuote == null)
@@ -502,11 +502,11 @@ namespace WeltaRia.DaltaRix
 
 			try
 			{
-				returnCode = m_oRemoteDataAccess.DoOrder(oQuote, out responseMessage, alHashCodes, UserID, false);
+				returnCode = m_oRemoteDataAccess.DoOrder(oQuote, ref responseMessage, alHashCodes, UserID, false);
 			}
 			catch
 			{
-				returnCode = w.ReturnCodes.NetworkUnavailable;
+				returnCode = w.ReturnCodes.NetworkProblems;
 			}
 
 			if (returnCode != w.ReturnCodes.Success)
@@ -557,7 +557,7 @@ namespace WeltaRia.DaltaRix
 				Message message = new Message();
 				message.MessageText = responseMessage;
 				bool messageFlag = false;
-				messageProcessed = messages.ProcessMessage(message, out messageFlag);
+				messageProcessed = messages.ProcessMessage(message, ref messageFlag);
 			}
 			finally
 			{
@@ -588,7 +588,7 @@ namespace WeltaRia.DaltaRix
 				oQuote.LastServerUpdate = oQD.LastServerUpdate;
 				// As with saves, when caching is active the quote is left marked for a cache
 				// update instead of clean.
-				LocalQuoteDirtyBit valNewDirtyBit = appConfig.AllowDataCaching && m_oLocalDataAccess.QuoteCacheOptions.Enabled ? LocalQuoteDirtyBit.DirtyForCacheUpdate : LocalQuoteDirtyBit.Clean;
+				LocalQuoteDirtyBit valNewDirtyBit = appConfig.AllowDataCaching && m_oLocalDataAccess.QuoteCacheOptions.Enabled ? LocalQuoteDirtyBit.UploadToCache : LocalQuoteDirtyBit.Clean;
 				m_oLocalDataAccess.EditQuote(oQuote, false, valNewDirtyBit);
 
 				msg = string.Format(IxnoLin.Strings.OrderQuoteInBackgroundSuccessfulQuoteNumber, appConfig.SystemNameRetailQuoteSingularCaps, oQuote.UserQuoteNumber);
