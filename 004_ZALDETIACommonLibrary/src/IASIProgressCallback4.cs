@@ -5,5 +5,15 @@ namespace ZALDETIA.CommonLibrary
     public interface IASIProgressCallback4
     {
         object Invoke(System.Delegate method);
+        object Invoke(System.Delegate method, params object[] args);
+        bool Canceled { get; }
+        void AbortWorkWithOptionalMessage(string Message);
+        void InitializeByDelegateOnly();
+        void TerminateByDelegateOnly();
+        void CancelButtonEnable(bool Value);
+        void SetMin(int min);
+        void SetMax(int max);
+        void SetCurrentValue(int value);
+        void SetLabelValue(string value);
     }
 }

@@ -78,6 +78,7 @@ namespace WeltaRia.WebCommon
         AlreadyLoggedIn,
         AlreadyUpToDate,
         FAILURE_DUPLICATE_KEY,
+        ServerBusy,
         // Other names the data access uses for the codes above (same values). Keep them last:
         // a member without a value after them would take the number after the alias.
         SUCCESS = Success, SUCCESSFUL = Success, success = Success, LoginSuccessful = Success,

@@ -15,6 +15,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         QuoteHeader,
         Clean = None,
         Dirty = UploadToServer,
-        DIRTY_EDIT_REMOTE = UploadToCache
+        DIRTY_EDIT_REMOTE = UploadToCache,
+		SaveOnLocalServer = QuoteHeader + 1
 	} 
 }

@@ -9,6 +9,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Unspecified,
 		Integration,
 		Pricing,
-        PKError
+        PKError,
+		NotLoaded
 	}
 }

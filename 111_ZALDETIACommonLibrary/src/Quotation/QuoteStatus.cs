@@ -52,6 +52,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         InProcessing,
         Undefined = None,
         FULLY_DELETED = Deleted,
-        NotProcessed = InProcessing + 1
+        NotProcessed = InProcessing + 1,
+		OrderReview,
+		UnCertifyPending
 	}
 }
