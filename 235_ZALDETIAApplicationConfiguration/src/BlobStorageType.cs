@@ -7,6 +7,9 @@ namespace ZALDETIA.ApplicationConfiguration
 		/// </summary>
 		NotSpecified = 0,
 
-		Azure
+		Azure,
+		Disc,
+		// no blob store: the unit configurations stay in the SQL database
+		Sql = NotSpecified
 	}
 }
