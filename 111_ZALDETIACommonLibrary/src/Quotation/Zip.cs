@@ -15,7 +15,7 @@ namespace ZALDETIA.CommonLibrary
 
         public static byte[] ZipData(string text)
         {
-            return ZipData(Encoding.UTF8.GetPreamble().Concat(Encoding.UTF8.GetBytes(text)).ToArray());
+            return ZipData(ConvertStringToUTF8WithBOMEncodedBinaryData(text));
         }
 
         /// <summary>
@@ -23,7 +23,7 @@ namespace ZALDETIA.CommonLibrary
         /// </summary>
         public static byte[] ZipData(string text, string password)
         {
-            return ZipData(Encoding.UTF8.GetPreamble().Concat(Encoding.UTF8.GetBytes(text)).ToArray(), password);
+            return ZipData(ConvertStringToUTF8WithBOMEncodedBinaryData(text), password);
         }
 
         /// <summary>
