@@ -18,7 +18,9 @@ namespace WeltaRia.WebCommon
 		CreateLocalDatabase = 6,
 		Autoloader = 7,
 		Upgrader = 8,
-        CacheManager = 9
+        CacheManager = 9,
+        B5 = 10, PAR = 11, PM3 = 12, ADT = 13, AdvancedPackage = 14, StandardPackage = 15, WHIT = 16, PKVendor = 17, VendorManager = 18,
+        Calnovio = CalnoVio
 	}
 
     public static class ConfiguratorConstants
@@ -79,6 +81,10 @@ namespace WeltaRia.WebCommon
         AlreadyUpToDate,
         FAILURE_DUPLICATE_KEY,
         ServerBusy,
+        UnexpectedError,
+        InvalidOperation,
+        NotEnoughParameters,
+        BRAND_FILTERING_RULES_DISABLED_ON_ORDER_SITE,
         // Other names the data access uses for the codes above (same values). Keep them last:
         // a member without a value after them would take the number after the alias.
         SUCCESS = Success, SUCCESSFUL = Success, success = Success, LoginSuccessful = Success,
@@ -100,7 +106,16 @@ namespace WeltaRia.WebCommon
         QuoteServiceDLLMismatch = IncompatibleVersion,
         NO_ACCESS = AccessDenied, RDAMETHODNOTIMPLEMENTED = MethodNotImplemented, DATA_ACCESS_NOT_SUPPORTED = MethodNotImplemented,
         Abort = Canceled, ThreadAbort = Canceled, DATA_ACCESS_THREADSTOPPED = Canceled,
-        QuoteAlreadyLocked = QuoteLocked, objectIsAlreadyLocked = QuoteLocked, NoData = DataNotFoundInDatabase
+        QuoteAlreadyLocked = QuoteLocked, objectIsAlreadyLocked = QuoteLocked, NoData = DataNotFoundInDatabase,
+        NotImplemented = MethodNotImplemented, UnknownException = SystemError,
+		prc_NOCONTENT = 41,
+		prc_INVALID_VALUES_PASSED_TO_API = 42,
+		prc_SUCCESS = Success,
+		AOK = Success, INCOMPATIBLE_VERSION = IncompatibleVersion,
+		RecordsInDataSetAndAppended = 43,
+		NoMessageOfTheDay = 44,
+		Communications = NetworkProblems, WarnUserPasswordNearExpiration = SuccessButPasswordAboutToExpire,
+		DataOutOfDate = DataConcurrencyError, UpdateFailed = Failure, Updated = Success, DATA_SAVED = Success
 	}
 
     /// <summary>
@@ -115,13 +130,17 @@ namespace WeltaRia.WebCommon
         /// </summary>
         None,
         LeadTimeCodes,
+        Unknown,
+        ConfiguratorLeadTimes = LeadTimeCodes,
+        LeadTime = LeadTimeCodes,
     }
 
     public enum LocalSyncType
     {
         Unknown,
         ProductTypes,
-        HeldItemTypes
+        HeldItemTypes,
+        HeldItems = HeldItemTypes
     }
 
     public enum AutoloaderMode
@@ -208,6 +227,12 @@ namespace WeltaRia.WebCommon
         ProductTreeNodeOverlayImages = 281474976710656,
         ABTests = 562949953421312,
         UserToTwoStepCompany = 1125899906842624,
+        ClientInstallers = 2251799813685248, DiscountsAndDistributors = 4503599627370496, PromotionsClientOverride = 9007199254740992, PromotionsDistributorOverride = 18014398509481984, ClientSynchronization = 36028797018963968, All = -1,
+        ABTestDefinitions = ABTests, AccessorySetup = AccessoryManagement, CenterpointViews = CenterPointViews, ClientTaxCodes = ClientsTaxCodes, DiscountCodesForUser = DiscountCodes, FavoriteData = MyFavorites, HeldItem = HeldItemTypes, ImageOverlayData = ProductTreeNodeOverlayImages, LicensedApplications = Licenses, PricingProfiles = PricingProfile,
+        ProjectQuestionConfigurations = ProjectsQandAConfig, QuotePrintHeaders = UserQuotePrintHeaders, ShippingZones = ShippingZone, SyncClientDisclaimers = ClientDisclaimers, SyncClientNotes = ClientNotes, SyncCompanies = TwoStepCompany, SyncFavorites = MyFavorites, SyncFullDiscounts = Discounts, SyncInstallCats = InstallationCategories, SyncInstallers = Installers,
+        SyncPayTerms = PayTerms, SyncPriceBooks = PriceBooks, SyncPromotionClients = Promotions, SyncPromotionClientDiscountOverrides = PromotionsClientOverride, SyncRuleFilteringBrandCatalogVersions = BrandVersionFilterRule, SyncSalesReps = SalesRep, SyncTaxCodes = TaxCode2, SyncTemplates = Templates, SyncUsersToCompanies = UserToTwoStepCompany,
+        TaxCodes = TaxCode2, TwoStepCompanyAccess = UserToTwoStepCompany, WorkflowStatus = WorkflowStatuses,
+        LicenseIDs = Licenses, ShippingBranches = ShippingBranch, Favorites = MyFavorites, QuoteTemplates = Templates
     }
 
     [Flags]
@@ -282,6 +307,10 @@ namespace WeltaRia.WebCommon
         /// The company's areas have different markup types.
         /// </summary>
         Different,
+        NOT_DEFINED = 6,
+        NoMarkUp = 7,
+        None = NOT_DEFINED,
+        NoMarkup = NoMarkUp, NotSet = NOT_DEFINED
     }
 
     public enum TwoStepCompanyMarkupPriceTypes
@@ -296,6 +325,7 @@ namespace WeltaRia.WebCommon
         TwoStepPrice,
         NA = NotSet,
         SellPrice,
+        NOT_DEFINED = NotSet,
     }
 
     public interface IOwnedDataSerializable
@@ -353,6 +383,8 @@ namespace WeltaRia.WebCommon
         /// No version stored.
         /// </summary>
         Unknown,
+        OriginalWithIncorrectDouble = 3,
+        VERSION_4_0_0_0 = 4,
     }
 
     public static class QuoteHashTypeStatic

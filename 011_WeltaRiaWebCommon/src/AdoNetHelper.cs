@@ -22,5 +22,25 @@ namespace WeltaRia.WebCommon
                 dataSet.ReadXml(stream, XmlReadMode.ReadSchema);
             return dataSet;
         }
+
+        /// <summary>
+        /// A table as bytes, the same way (its XML with the schema).
+        /// </summary>
+        public static byte[] SerializeDataTable(DataTable table)
+        {
+            using (var stream = new MemoryStream())
+            {
+                table.WriteXml(stream, XmlWriteMode.WriteSchema);
+                return stream.ToArray();
+            }
+        }
+
+        public static DataTable DeserializeDataTable(byte[] data)
+        {
+            var table = new DataTable();
+            using (var stream = new MemoryStream(data))
+                table.ReadXml(stream);
+            return table;
+        }
     }
 }

@@ -24,5 +24,9 @@ namespace WeltaRia.WebCommon
         public string GlobalChangesSeries;
         [DataMember]
         public DateTime GlobalChangesSeriesLastUpdated;
+        [DataMember]
+        public int[] PreferencesLCIDs;
+        [DataMember]
+        public int[] GlobalChangesLCIDs;
     }
 }

@@ -150,5 +150,13 @@ namespace WeltaRia.WebCommon
             writer.Close();
             return data;
         }
+
+        /// <summary>
+        /// The instance form of ReturnData(writer, CalledFromParent) that 121's remoted calls use.
+        /// </summary>
+        public byte[] ReturnData(bool CalledFromParent)
+        {
+            return ReturnData(this, CalledFromParent);
+        }
     }
 }

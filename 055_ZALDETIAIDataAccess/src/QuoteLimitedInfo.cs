@@ -676,5 +676,22 @@ namespace ZALDETIA.IDataAccess
         }
 
         #endregion BinarySerialization
+
+        // The names 121's quote tree loader (GetQuoteChildren) reads into; QuoteStatus and ErrorMessage are Status and QuoteErrorMessage.
+        public Guid ParentQuoteID { get; set; }
+        public QuoteStatus QuoteStatus
+        {
+            get { return Status; }
+            set { Status = value; }
+        }
+        public string Freight { get; set; }
+        public string ErrorMessage
+        {
+            get { return QuoteErrorMessage; }
+            set { QuoteErrorMessage = value; }
+        }
+        public DateTime LastWebUpdate { get; set; }
+        public DateTime LastLayoutUpdate { get; set; }
+        public bool NeedsAttention { get; set; }
     }
 }

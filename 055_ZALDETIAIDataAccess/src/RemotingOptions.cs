@@ -33,7 +33,12 @@ namespace ZALDETIA.IDataAccess
     public enum RemoteDataAccessSQLContext
     {
         Unknown = 0,
-        TouchQuote = 1
+        TouchQuote = 1,
+        Base = 2,
+        Sales = 3,
+        Import = 4,
+        ItemLink = 5,
+        Manufacturer = 6
     }
 
     /// <summary>
@@ -103,7 +108,19 @@ namespace ZALDETIA.IDataAccess
         InPlace,
         Processing,
         Queued,
-        Unknown
+        Unknown,
+        Error = 13,
+        LockedBySourceApp = 14,
+        LockedFailed = 15,
+        NoReasonGiven = 16,
+        Success = 17,
+        ItemLockedByGivenUser = LockedByCurrentUser,
+        ItemUnlocked = NotLocked,
+        Unlocked = NotLocked,
+        LockedByOrderProcessing = LockedForOrderProcessing,
+        LockedByOther = LockedByAnotherUser,
+        NotSpecified = NoReasonGiven,
+        LockedInDatabaseAndForProcessing = 18
     } // End of enum LockReason
 
     /// <summary>

@@ -117,11 +117,11 @@ namespace ZALDETIA.UserManagement
                 if (!ApplicationVersioning.Initialized)
                 {
                     RemoteDataAccess.RemoteDataAccess rda = new RemoteDataAccess.RemoteDataAccess(m_ConfigObject, m_User);
-                    retVal = rda.InitializeVersioning(ref returnCode, null);
+                    retVal = rda.InitializeVersioning(out returnCode, null);
                 }
 
                 // get the user management version
-                serviceVersion = VersioningHelper.GetServiceVersion(ServiceType.UserManagement);
+                serviceVersion = VersioningHelper.GetServiceVersion(ServiceType.UserManagementServices);
             }
             return retVal;
         }
@@ -158,7 +158,7 @@ namespace ZALDETIA.UserManagement
                 var clientListInput = new ArrayList();
                 clientListInput.Add(clientData);
                 var encodedClientdata = userManagementService.GetClientInfo(ClientID);
-                clientDataList = clientData.LoadSerialization(Zip.UnZipData(Convert.FromBase64String(encodedClientdata)), isVersion1xx: true);
+                clientDataList = clientData.LoadSerialization(Zip.UnZipData(Convert.FromBase64String(encodedClientdata)));
             }
             return clientDataList;
         }
@@ -244,14 +244,14 @@ namespace ZALDETIA.UserManagement
             return (ReturnCodes)returnCode;
         }
 
-        public ZALDETIA.User.clsMachineList GetMachinesCorrespondingTo(System.Guid userID)
+        public ZALDETIA.AutoloaderLib.Shared.clsMachineList GetMachinesCorrespondingTo(System.Guid userID)
         {
             // Deserializing utility object
-            ZALDETIA.User.clsMachine workObj = new ZALDETIA.User.clsMachine();
+            ZALDETIA.AutoloaderLib.Shared.clsMachine workObj = new ZALDETIA.AutoloaderLib.Shared.clsMachine();
 
             // Output variables
             ReturnCodes returnCode;
-            ZALDETIA.User.clsMachineList retObj = new ZALDETIA.User.clsMachineList(); ;
+            ZALDETIA.AutoloaderLib.Shared.clsMachineList retObj = new ZALDETIA.AutoloaderLib.Shared.clsMachineList(); ;
 
             // Webservice
             UserManagementServices userManagementService;
@@ -309,7 +309,7 @@ namespace ZALDETIA.UserManagement
                     var symmetric = new Symmetric(Symmetric.Provider.Rijndael, true);
                     var key = new Data(m_User.SessionCookie.EncryptionKey);
                     var encryptedUserIP = symmetric.Encrypt(new Data(serializedUser, encoding), key);
-                    returnCode = (ReturnCodes)userManagementService.InsertUserVersioned(encryptedUserIP.ToBase64(), out insertUserOutput);
+                    returnCode = (ReturnCodes)userManagementService.InsertUserVersioned(encryptedUserIP.Base64, out insertUserOutput);
                 }
 
                 // Insert a new user needs to have at least one corresponding client
@@ -515,7 +515,7 @@ namespace ZALDETIA.UserManagement
                     var symmetric = new Symmetric(Symmetric.Provider.Rijndael, true);
                     var key = new Data(m_User.SessionCookie.EncryptionKey);
                     var encryptedUpdateUserIP = symmetric.Encrypt(new Data(strUserData, encoding), key);
-                    returnCode = (ReturnCodes)umService.UpdateUserVersioned(encryptedUpdateUserIP.ToBase64(), out updateUserOutput);
+                    returnCode = (ReturnCodes)umService.UpdateUserVersioned(encryptedUpdateUserIP.Base64, out updateUserOutput);
                 }
 
                 // Need to update user to client relation since there are some changes in user
@@ -605,7 +605,7 @@ namespace ZALDETIA.UserManagement
                     var symmetric = new Symmetric(Symmetric.Provider.Rijndael, true);
                     var key = new Data(m_User.SessionCookie.EncryptionKey);
                     var encryptedUpdateUserIP = symmetric.Encrypt(new Data(serializedUser, encoding), key);
-                    returnCode = (ReturnCodes)umService.UpdateUserVersioned(encryptedUpdateUserIP.ToBase64(), out updateUserOutput);
+                    returnCode = (ReturnCodes)umService.UpdateUserVersioned(encryptedUpdateUserIP.Base64, out updateUserOutput);
                 }
             }
             return returnCode;
@@ -662,7 +662,7 @@ namespace ZALDETIA.UserManagement
                     var symmetric = new Symmetric(Symmetric.Provider.Rijndael, true);
                     var key = new Data(m_User.SessionCookie.EncryptionKey);
                     var encryptedUpdateUserIP = symmetric.Encrypt(new Data(serializedUser, encoding), key);
-                    returnCode = (ReturnCodes)umService.UpdateSelfVersioned(encryptedUpdateUserIP.ToBase64(), out updateUserOutput);
+                    returnCode = (ReturnCodes)umService.UpdateSelfVersioned(encryptedUpdateUserIP.Base64, out updateUserOutput);
                 }
             }
             return returnCode;
@@ -898,7 +898,7 @@ namespace ZALDETIA.UserManagement
             var data = new Data(m_User.SessionCookie.EncryptionKey);
             // The input is always UTF-8 here, whatever the version 5 or 6 encoding split used
             // elsewhere.
-            string base64 = aesDataEncrypt.Encrypt(new Data(inputParams.GetSerialization(), Encoding.UTF8), data).ToBase64();
+            string base64 = aesDataEncrypt.Encrypt(new Data(inputParams.GetSerialization(), Encoding.UTF8), data).Base64;
 
             // validate response
             var returnCode = userManagementService.GetUsersAssociatedWithVersioned(base64, out outputUsers);
@@ -1044,7 +1044,7 @@ namespace ZALDETIA.UserManagement
             var aesDataEncrypt = new Symmetric(Symmetric.Provider.Rijndael, true);
             var data = new Data(m_User.SessionCookie.EncryptionKey);
 
-            string base64 = aesDataEncrypt.Encrypt(new Data(inputParams.GetSerialization(), encoding), data).ToBase64();
+            string base64 = aesDataEncrypt.Encrypt(new Data(inputParams.GetSerialization(), encoding), data).Base64;
 
             outputParams = new GetAssociatedUsersOutputParams();
 
@@ -1523,7 +1523,7 @@ namespace ZALDETIA.UserManagement
                     var data = new Data(m_User.SessionCookie.EncryptionKey);
                     string aesParametersForUpdateUserPassword = new UpdatePasswordForUserInput(user.UserID, user.Password, iUpdateExpirationDays).GetSerialization();
 
-                    string base64= aesDataEncrypt.Encrypt(new Data(aesParametersForUpdateUserPassword, encoding), data).ToBase64();
+                    string base64= aesDataEncrypt.Encrypt(new Data(aesParametersForUpdateUserPassword, encoding), data).Base64;
 
                     returnCode = (ReturnCodes)userManagementService.UpdatePasswordUserVersioned(base64, out updateUserPasswordOutput);
                     if (returnCode == ReturnCodes.Success)
@@ -1561,6 +1561,21 @@ namespace ZALDETIA.UserManagement
                     this.DoUpdateUsersToApps(UserID, CenterPoint, CalnoVio, PKTools, CreateNewPK, EMU, CacheManager);
                 }
             }
+        }
+
+        private ReturnCodes DoUpdateUsersToApps(System.Guid UserID, bool CenterPoint, bool CalnoVio,
+            bool PKTools, bool CreateNewPK, bool EMU, bool CacheManager)
+        {
+            ReturnCodes returnCode;
+            UserManagementServices userManagementService;
+            int? serviceVersion;
+
+            if (this.GetUserManagementService(out userManagementService, out serviceVersion, out returnCode))
+            {
+                returnCode = (ReturnCodes)userManagementService.UpdateUsersToApps(UserID, CenterPoint, CalnoVio, PKTools, CreateNewPK, EMU, CacheManager);
+            }
+
+            return returnCode;
         }
 
         /// <summary>
@@ -1685,7 +1700,7 @@ namespace ZALDETIA.UserManagement
             int? serviceVersion;
             if (this.GetUserManagementService(out service, out serviceVersion, out returnCode))
             {
-                list = new Report().LoadSerialization(Zip.UnZipData(Convert.FromBase64String(service.GetAllReports())));
+                list = new WeltaRia.WebCommon.Report().LoadSerialization(Zip.UnZipData(Convert.FromBase64String(service.GetAllReports())));
             }
 
             return list;
@@ -1703,7 +1718,7 @@ namespace ZALDETIA.UserManagement
             int? serviceVersion;
             if (this.GetUserManagementService(out service, out serviceVersion, out returnCode))
             {
-                list = new Report().LoadSerialization(Zip.UnZipData(Convert.FromBase64String(service.GetReportsForClient(ClientID))));
+                list = new WeltaRia.WebCommon.Report().LoadSerialization(Zip.UnZipData(Convert.FromBase64String(service.GetReportsForClient(ClientID))));
             }
 
             return list;
@@ -1720,7 +1735,7 @@ namespace ZALDETIA.UserManagement
 
             if (this.GetUserManagementService(out service, out serviceVersion, out returnCode))
             {
-                string sReports = Convert.ToBase64String(Zip.ZipData(new Report().GetSerialization(reports)));
+                string sReports = Convert.ToBase64String(Zip.ZipData(new WeltaRia.WebCommon.Report().GetSerialization(reports)));
                 service.SetReportsForClient(ClientID, sReports);
             }
         }
@@ -1829,7 +1844,7 @@ namespace ZALDETIA.UserManagement
 
             var aesDataEncrypt = new Symmetric(Symmetric.Provider.Rijndael, true);
             var data = new Data(m_User.SessionCookie.EncryptionKey);
-            string base64 = aesDataEncrypt.Encrypt(new Data(inputParams.GetSerialization(), encoding), data).ToBase64();
+            string base64 = aesDataEncrypt.Encrypt(new Data(inputParams.GetSerialization(), encoding), data).Base64;
 
             // validate response
             var returnCode = userManagementService.GetSupportedUsersForUserVersioned(base64, out supportedUsers);

@@ -5,6 +5,7 @@ using System.Data.SqlClient;
 using System.Collections;
 using System.Linq;
 using ZALDETIA.User;
+using ZALDETIA.AutoloaderLib.Shared;
 using WeltaRia;
 using WeltaRia.WebCommon;
 using ZALDETIA.IDataAccess;
@@ -2836,10 +2837,10 @@ namespace ZALDETIA.UserManagement
 					comm.CommandType = System.Data.CommandType.StoredProcedure;
 					using (SqlDataReader sqlResults = comm.ExecuteReader())
 					{
-						Report report = new Report();
+						WeltaRia.WebCommon.Report report = new WeltaRia.WebCommon.Report();
 						while (sqlResults.Read())
 						{
-							report = new Report();
+							report = new WeltaRia.WebCommon.Report();
 							if (!sqlResults.IsDBNull(0))
 							{
 								report.ReportID = sqlResults.GetGuid(0);
@@ -2883,7 +2884,7 @@ namespace ZALDETIA.UserManagement
 								report.LayoutType = Convert.ToInt32(sqlResults.GetByte(8));
 							}
 
-							if (report.LayoutType == (int)ReportLayoutType.Scripts)
+							if (report.LayoutType == (int)ActiveReportLayoutType.HTML)
 							{
 								report.ScriptReferences = new List<string>(2);
 								report.ScriptReferences.Add(sqlResults.IsDBNull(9) ? string.Empty : sqlResults.GetString(9));
@@ -2915,10 +2916,10 @@ namespace ZALDETIA.UserManagement
 					comm.Parameters.AddWithValue("@ClientID", ClientID);
 					using (SqlDataReader sqlResults = comm.ExecuteReader())
 					{
-						Report report = new Report();
+						WeltaRia.WebCommon.Report report = new WeltaRia.WebCommon.Report();
 						while (sqlResults.Read())
 						{
-							report = new Report();
+							report = new WeltaRia.WebCommon.Report();
 							if (!sqlResults.IsDBNull(0))
 							{
 								report.ReportID = sqlResults.GetGuid(0);
@@ -2961,7 +2962,7 @@ namespace ZALDETIA.UserManagement
 								report.LayoutType = Convert.ToInt32(sqlResults.GetByte(8));
 							}
 
-							if (report.LayoutType == (int)ReportLayoutType.Scripts)
+							if (report.LayoutType == (int)ActiveReportLayoutType.HTML)
 							{
 								report.ScriptReferences = new List<string>(2);
 								report.ScriptReferences.Add(sqlResults.IsDBNull(9) ? string.Empty : sqlResults.GetString(9));
@@ -2996,12 +2997,12 @@ namespace ZALDETIA.UserManagement
 					// receives as no reports.
 					for (int i = 0; i < reports.Count - 1; i++)
 					{
-						Report report = reports[i];
+						WeltaRia.WebCommon.Report report = reports[i];
 						reportIds = reportIds + report.ReportID.ToString() + ",";
 					}
 					if (reports.Count > 0)
 					{
-						Report report = reports[reports.Count - 1];
+						WeltaRia.WebCommon.Report report = reports[reports.Count - 1];
 						reportIds = reportIds + report.ReportID.ToString();
 					}
 					comm.Parameters.AddWithValue("@ReportIDs", reportIds);

@@ -6,6 +6,7 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.User;
+using ZALDETIA.AutoloaderLib.Shared;
 using ZALDETIA.ApplicationConfiguration;
 using System.Linq;
 

@@ -9,5 +9,6 @@ namespace ZALDETIA.CommonLibrary
         void Save(string filePath);
         int GetPKCacheHits(LimitedCachingObjectType objectType);
         int GetPKCacheMisses(LimitedCachingObjectType objectType);
+        void ClearCacheHitsAndMisses();
     }
 }

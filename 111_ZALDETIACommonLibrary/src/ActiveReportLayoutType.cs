@@ -5,6 +5,8 @@ namespace ZALDETIA.CommonLibrary
     {
         ActiveReportsTwo = 0,
         ActiveReportsNine = 1,
-        HTML = 2
+        HTML = 2,
+        UI = 3,
+        WebBrowser = 4,
     }
 }

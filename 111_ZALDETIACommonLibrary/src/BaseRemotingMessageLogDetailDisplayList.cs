@@ -120,6 +120,10 @@ namespace ZALDETIA.CommonLibrary
             if (CalledFromParent == false)
                 reader.Close();
         }
+        public int ID { get; set; }
+        public int SequenceNumber { get; set; }
+        public string DetailText { get; set; }
+        public int MessageLength { get; set; }
     }
 
     internal class BaseRemotingMessageLogDisplayList : WELLERIABinarySerializationList<BaseRemotingMessageLogDisplay>

@@ -659,5 +659,21 @@ namespace ZALDETIA.CommonLibrary
 
             return collection;
         }
+
+        /// <summary>
+        /// The generic form 121's remoted calls use: List&lt;string&gt; read from a reader, as LoadBinarySerialization(reader) reads it.
+        /// </summary>
+        public static List<T> LoadBinarySerialization<T>(SerializationReader reader)
+        {
+            return (List<T>)(object)LoadBinarySerialization(reader);
+        }
+
+        /// <summary>
+        /// The generic form 121's remoted calls use: List&lt;Guid&gt; read from bytes, as LoadBinarySerialization(Data) reads it.
+        /// </summary>
+        public static List<T> LoadBinarySerialization<T>(byte[] Data)
+        {
+            return (List<T>)(object)LoadBinarySerialization(Data);
+        }
     }
 }

@@ -3,5 +3,7 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum ChangeActionBy
     {
+        None = 0,
+        Dashboard = 1,
     }
 }

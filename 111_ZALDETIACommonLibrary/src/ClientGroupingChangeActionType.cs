@@ -16,6 +16,20 @@ namespace ZALDETIA.CommonLibrary
         RenamedGroup = 64,
         ChangedExcludeFromVendor = 128,
         ChangedGroupType = 256,
-        ChangedGroupVersion = 512
+        ChangedGroupVersion = 512,
+        Added = 1024,
+        Edited = 2048,
+        GroupUpdated = 4096,
+        GroupList = 8192,
+        Deleted = DeletedGroup,
+        StoreAdded = AddedStore,
+        StoresAdded = AddedStore,
+        StoreDeleted = DeletedStore,
+        StoresDeleted = DeletedStore,
+        TypeChanged = ChangedGroupType,
+        VersionUpdated = ChangedGroupVersion,
+        ExcludedFromExport = ChangedExcludeFromVendor,
+        ChildGroupsAdded = AddedHierarchyNode,
+        ChildGroupsDeleted = DeletedHierarchyNode,
     }
 }

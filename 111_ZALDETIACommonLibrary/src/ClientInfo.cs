@@ -687,5 +687,13 @@ namespace ZALDETIA.CommonLibrary
 
           #endregion
 
+         /// <summary>
+         /// The extra field of that 1-based index, as get_ExtraField/set_ExtraField hold it (121 reads them in by index).
+         /// </summary>
+         public string this[int Index]
+         {
+              get { return get_ExtraField(Index); }
+              set { set_ExtraField(Index, value); }
+         }
      }
 }

@@ -229,5 +229,6 @@ namespace ZALDETIA.CommonLibrary
             return Charge.ToString() + " - " + CustomerCharge.ToString();
         }
         #endregion Other Overrides
+        public string InstallerName { get; set; }
     }
 }

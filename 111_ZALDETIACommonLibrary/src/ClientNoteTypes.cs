@@ -3,6 +3,8 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum ClientNoteTypes
     {
-        Normal = 0
+        Changes = 0,
+        Reference = 1,
+        Normal = Changes,
     }
 }

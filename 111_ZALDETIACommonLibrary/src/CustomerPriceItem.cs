@@ -150,7 +150,8 @@ namespace ZALDETIA.CommonLibrary
             Percentage = 16,
             Amount = 32,
             CustomerListPricePreCalculated = 64,
-            Tiered = 128
+            Tiered = 128,
+            LineItemMaster_AllManufacturerTier = 512, LineItemMaster_PerManufacturerTier = 1024, LineItemMaster_Tiered = Tiered
         }
 
         public enum Status

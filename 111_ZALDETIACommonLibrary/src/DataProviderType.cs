@@ -14,6 +14,7 @@ namespace ZALDETIA.CommonLibrary
         Sqlite = SQLite,
         DP_TYPE_SQLSERVERCE = SQLCE,
         SqlCE = SQLCE,
+        JetOleDb = OleDb,
         SqlCe = SQLCE,
         SqlServerCE = SQLCE,
         SqlServerCe = SQLCE,

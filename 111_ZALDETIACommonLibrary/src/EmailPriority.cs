@@ -3,6 +3,7 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum EmailPriority
     {
-        Normal = 0
+        Normal = 0,
+        MediumPriority = Normal,
     }
 }

@@ -163,7 +163,8 @@ namespace ZALDETIA.CommonLibrary
         DealerManufacturer,
         CustomerDealerManufacturer,
         DisplayAsTBD,
-        FillWithPriceZero
+        FillWithPriceZero,
+        AlwaysTBD = 5
     }
 
     /// <summary>
@@ -176,7 +177,8 @@ namespace ZALDETIA.CommonLibrary
         Inactive,
         Deleted,
         Hold,
-        Prospect
+        Prospect,
+        InActive = Inactive,
     }
 
     /// <summary>
@@ -196,7 +198,11 @@ namespace ZALDETIA.CommonLibrary
         Default = 8,
         ZeroQuestion = 9,
         WarnOnce = 10,
-        NoStop = None
+        NoStop = None,
+        Queued = 11,
+        FailedBacked = 12,
+        Locked = 13,
+        Successful = 14
     }
 
     public enum TransactionStatuses
@@ -205,7 +211,8 @@ namespace ZALDETIA.CommonLibrary
         Incomplete,
         Processed,
         Integrated,
-        Error
+        Error,
+        Success = Processed,
     }
 
     /// <summary>
@@ -221,6 +228,12 @@ namespace ZALDETIA.CommonLibrary
         Quote2,
         ProjectForWindows,
         QuoteForWindows,
+        ProjectManager = 8,
+        LimitedProjectManager = 9,
+        POM = 10,
+        Ottimate = 11,
+        Assessment = 12,
+        Service = 13,
     }
 
     /// <summary>
@@ -242,7 +255,10 @@ namespace ZALDETIA.CommonLibrary
         StartEngineering,
         LineItemProcess,
         OrderOnComplete,
-        CompleteOnOrder
+        CompleteOnOrder,
+        CustomProcess = 15,
+        CustomProcessTask = 16,
+        Appointment = ScheduleAppointment,
     }
 
     /// <summary>
@@ -265,7 +281,14 @@ namespace ZALDETIA.CommonLibrary
         Production = 3,
         NotApplicable = 4,
         Distributor = DCP,
-        Manufacturer = MCP
+        Manufacturer = MCP,
+        Default = 5,
+        Internal = 6,
+        Staging = 7,
+        None = NotApplicable,
+        Standard = 8, Contractor = 9, Normal = Standard, Dealer = DCP,
+        FENMERO = 10,
+        QSR = 11
     }
 
     public enum UserInfoTabEnum
@@ -287,7 +310,10 @@ namespace ZALDETIA.CommonLibrary
     {
         Catalog,
         CentralizedProductFilterVersion,
-        PK
+        PK,
+        VersionID = 3,
+        PKConfigurator = PK,
+        BrandCatalog = Catalog, CentralizedProductFiltering = CentralizedProductFilterVersion, Product = PK
     }
 
     /// <summary>
@@ -350,7 +376,8 @@ namespace ZALDETIA.CommonLibrary
         Always = 0,
         Manufacturer,
         ClientHasInstaller,
-        QuoteLeadTimeAndCustomLineInstallable
+        QuoteLeadTimeAndCustomLineInstallable,
+        ClientHasInstallers = ClientHasInstaller
     }
 
     public enum WorkflowLinkTypes
@@ -370,7 +397,10 @@ namespace ZALDETIA.CommonLibrary
         None = 0,
         Active = 1,
         Inactive = 2,
-        Unknown = None
+        Unknown = None,
+        Deleted = 3,
+        System = 4,
+        NotSet = None,
     }
 
     public static class TrainingCodes
@@ -384,12 +414,14 @@ namespace ZALDETIA.CommonLibrary
         Success,
         TranslationsNotImplemented,
         CultureNotImplemented,
+        NoAction = 3,
     }
 
     public enum TranslationTables
     {
         CustomerPriceItems,
-        ImportDefinition
+        ImportDefinition,
+        Correct = 2,
     }
 
     public enum TaxExemptChanges
@@ -412,7 +444,8 @@ namespace ZALDETIA.CommonLibrary
         CustomerTax1 = 0,
         CustomerTax2,
         DealerTax1,
-        DealerTax2
+        DealerTax2,
+        CustomerTax1Rate = CustomerTax1, CustomerTax2Rate = CustomerTax2, DealerTax1Percent = DealerTax1, DealerTax2Percent = DealerTax2
     }
 
     /// <summary>
@@ -453,7 +486,12 @@ namespace ZALDETIA.CommonLibrary
         Removal,
         Client,
         Site,
-        UnitType
+        UnitType,
+        General = TouchTimes,
+        Service = TouchTimeServices,
+        Component = TouchTimeComponents,
+        Problem = TouchTimeProblems,
+        List = TouchTimeComponents, Labor = TouchTimeServices
     }
 
     /// <summary>
@@ -466,7 +504,8 @@ namespace ZALDETIA.CommonLibrary
         /// </summary>
         NotSpecified = 0,
         Builder,
-        HomeOwner 
+        HomeOwner, 
+        NotApplicable = NotSpecified,
     }
 
 }

@@ -5,6 +5,9 @@ namespace ZALDETIA.CommonLibrary
     {
         NoChange = 0,
         FalseToTrue = 1,
-        TrueToFalse = 2
+        TrueToFalse = 2,
+        None = NoChange,
+        From_False_To_True = FalseToTrue,
+        From_True_To_False = TrueToFalse,
     }
 }

@@ -53,5 +53,8 @@ namespace ZALDETIA.CommonLibrary
         {
             WeltaRia.WebCommon.XmlPropertySerialization.LoadInto(xml, this);
         }
+
+        /// <summary>The favorite's tags as stored (Favorites.Tags); null when it has none.</summary>
+        public string Tags { get; set; }
     }
 }

@@ -3,5 +3,6 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum FaxDataSources
     {
+        Outbound = 0,
     }
 }

@@ -5,6 +5,8 @@ namespace ZALDETIA.CommonLibrary
     {
         Client = 0,
         ClientShippingAddress = 1,
-        ClientShipAddress = ClientShippingAddress
+        ClientShipAddress = ClientShippingAddress,
+        ClientShipToContact = 2,
+        ClientShipTo = ClientShippingAddress,
     }
 }

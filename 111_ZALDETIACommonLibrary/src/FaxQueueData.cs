@@ -626,6 +626,18 @@ namespace ZALDETIA.CommonLibrary
 			reader.Close();					
 		}
 		#endregion
+	    public FaxMessageType MessageType { get; set; }
+	    public FaxMessageType ParentType { get; set; }
+	    public ContactReasonType ContactReason { get; set; }
+	    public DateTime DateModified { get; set; }
+	    public string ExtraData { get; set; }
+	    public string FaxID { get; set; }
+	    public Guid FaxWebServiceID { get; set; }
+	    public byte[] FileData { get; set; }
+	    public string FileName { get; set; }
+	    public string History { get; set; }
+	    public Guid? OriginalBatchQueueId { get; set; }
+	    public string RepName { get; set; }
 	}
 
 	

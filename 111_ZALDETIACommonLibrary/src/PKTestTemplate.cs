@@ -176,5 +176,7 @@ namespace ZALDETIA.CommonLibrary
 
         #endregion
 
+        public System.Collections.Generic.List<PKAutomationTestFolder> StockUnits { get; set; } = new System.Collections.Generic.List<PKAutomationTestFolder>();
+        public PricingPackage SourcePL { get; set; }
     }
 }

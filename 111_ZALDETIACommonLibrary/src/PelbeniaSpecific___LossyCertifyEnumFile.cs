@@ -260,7 +260,12 @@ namespace ZALDETIA.CommonLibrary
 	public enum LicensedModules
 	{
 		WorkflowQueue,
-		InstallationServiceResourceScheduling
+		InstallationServiceResourceScheduling,
+		Quoting = 2,
+		ProductionPlus = 3,
+		C = 4,
+		CenterPoint = 5,
+		TouchTime = 6,
 	}
 
 	public enum LimitedActionsStatusLevel
@@ -277,7 +282,8 @@ namespace ZALDETIA.CommonLibrary
 		Window,
 		GrilleApp,
 		GrillePattern,
-		PKLibrary
+		PKLibrary,
+		MemberWindow = Window, AppLimitGrille = GrilleApp, AppLimitGrillePattern = GrillePattern
 	}
 
 	public enum LineEditRequestType
@@ -305,7 +311,8 @@ namespace ZALDETIA.CommonLibrary
 	{
 		Full,
 		Lite,
-		MultiLine
+		MultiLine,
+		SkuMasterView = 3
 	}
 
 	public enum LineItemDisplayColumns
@@ -356,7 +363,8 @@ namespace ZALDETIA.CommonLibrary
 		LineItemMaster,
 		LineItem,
 		InvalidData,
-		SetupCharge
+		SetupCharge,
+		LineItemMasterNoumenon = 4
 	}
 
 	public enum LineItemLockType
@@ -419,7 +427,10 @@ namespace ZALDETIA.CommonLibrary
 		NotSet,
 		Active,
 		Expired,
-		FulFilled
+		FulFilled,
+		Paid = 4,
+		NotValidated = NotSet,
+		Valid = Active
 	}
 
 	public enum LoadQuoteAction
@@ -473,7 +484,8 @@ namespace ZALDETIA.CommonLibrary
 		NeverLoggedIn,
 		ForcedLocalLogin,
 		IncompatibleVersion,
-		LocalDatabaseCorrupt
+		LocalDatabaseCorrupt,
+		None = 18
 	}
 
 	public enum MOTDSupportedApplications
@@ -920,7 +932,8 @@ namespace ZALDETIA.CommonLibrary
 		Note3,
 		Note4,
 		Note5,
-		Note6
+		Note6,
+		Count
 	}
 
 	public enum NotificationActions
@@ -1021,7 +1034,8 @@ namespace ZALDETIA.CommonLibrary
 	public enum PKAutomationTemplateTypeEnum
 	{
 		PKTestBed,
-		PKDatabase
+		PKDatabase,
+		ConformanceTest = 2,
 	}
 
 	/// <summary>
@@ -1260,7 +1274,11 @@ namespace ZALDETIA.CommonLibrary
 		/// Not Quotable
 		/// </summary>
 		Internal,
-		Server
+		Server,
+		Standard = 4,
+		Manufacturer = 5,
+		UnSupported = 6,
+		InternalTest = InternalTesting,
 	}
 
 	/// <summary>
@@ -1271,6 +1289,8 @@ namespace ZALDETIA.CommonLibrary
 		None = 0,
 		Resell = 1,
 		CutLength = 2,
+		UnitOfMeasure = Resell,
+		Unknown = None,
 	}
 
 
@@ -1312,7 +1332,10 @@ namespace ZALDETIA.CommonLibrary
 		/// Evaluated to false by client business rules
 		/// </summary>
 		CustomLogicSkip,
-		NoUpatesNeeded
+		NoUpatesNeeded,
+		SpecialUnitSubmitted = 8,
+		VendorLine = DealerVendorLine,
+		UpToDateLine = NoUpatesNeeded
 	}
 
 	public enum PostalCodeSearchField
@@ -1328,7 +1351,8 @@ namespace ZALDETIA.CommonLibrary
 		Quote,
 		Client,
 		Contact,
-		PricingProfile
+		PricingProfile,
+		Normal
 	}
 
 	public enum PriceModOverrideType
@@ -1582,7 +1606,9 @@ namespace ZALDETIA.CommonLibrary
 		None,
 		New,
 		Update,
-		Delete
+		Delete,
+		Add = New,
+		Edit = Update,
 	}
 
 	public enum QuoteSaveContext
@@ -1661,7 +1687,13 @@ namespace ZALDETIA.CommonLibrary
 		Complete,
 		Dismissed,
 		Unreachable,
-		Overdue
+		Overdue,
+		NotStarted = 6,
+		Started = 7,
+		Available = 8,
+		DueToday = 9,
+		CompletedLate = 10,
+		Completed = Complete,
 	}
 
 	public enum QuoteWFInfoSortOptions
@@ -1694,7 +1726,9 @@ namespace ZALDETIA.CommonLibrary
 		/// <summary>
 		/// Releasing all of the screens for viewing quote prints in TestBed.
 		/// </summary>
-		RequireReleaseAllScreensSecurity = 0x02
+		RequireReleaseAllScreensSecurity = 0x02,
+		Never = 0x04,
+		SecurityRequiredForReleaseAllScreens = RequireReleaseAllScreensSecurity,
 	}
 
 	public enum ReminderTypes

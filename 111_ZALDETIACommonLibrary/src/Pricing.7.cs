@@ -237,6 +237,7 @@ namespace ZALDETIA.CommonLibrary
             UseLowestValue = 0,
             UseHighestValue,
             UseSum,
+            MinimumDiscountPercentage = UseLowestValue, MaximumDiscountPercentage = UseHighestValue, AddAllDiscountsTogether = UseSum
         }
 
         private enum PriceTraceIndent

@@ -51,6 +51,12 @@ namespace ZALDETIA.CommonLibrary
             return value != null && value.IndexOfAny(new[] { '*', '?', '%', '_' }) >= 0;
         }
 
+        /// <summary>Text for inside a '%...%' LIKE literal of SQL Server: quotes doubled, [ % _ matched as themselves; null gives "".</summary>
+        public static string MakeStringLiteralSafeForSQLLikeClause(string value)
+        {
+            return MakeSQLStatementSafeQuotesAllowed(value).Replace("[", "[[]").Replace("%", "[%]").Replace("_", "[_]");
+        }
+
         /// <summary>The user's wildcards in SQL's: * becomes %, ? becomes _.</summary>
         public static string MakeSQLStatementForWildCardSearch(string value)
         {

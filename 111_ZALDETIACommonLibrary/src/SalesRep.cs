@@ -74,5 +74,10 @@ namespace ZALDETIA.CommonLibrary
             Active = reader.ReadOptimizedString();
             if (!CalledFromParent) reader.Close();
         }
+
+        // Read from SalesPeople by 121's server data access (and sent on to the ERP).
+        public string IntegrationID { get; set; }
+        public int SalesTerritoryID { get; set; }
+        public float Commission { get; set; }
     }
 }

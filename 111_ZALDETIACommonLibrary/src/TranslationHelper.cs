@@ -1,7 +1,9 @@
 // TranslationHelper: missing from the first commit; written from its callers (clsNameValueVisible.DisplayName, which
 // shows the raw name when this gives an empty string; the Translator, which loads the price-mod translations into it;
-// the local data access, which loads the discount translations).
+// the local data access, which loads the discount translations; the loading splash and the image converters, which
+// look for an image of the user's language beside the program).
 using System.Collections.Generic;
+using System.Globalization;
 
 namespace ZALDETIA.CommonLibrary
 {
@@ -45,6 +47,24 @@ namespace ZALDETIA.CommonLibrary
                     return translatedName;
             lock (m_dDiscountsTranslations)
                 return m_dDiscountsTranslations.TryGetValue(lcid + "|" + name, out translatedName) ? translatedName : string.Empty;
+        }
+
+        /// <summary>
+        /// Where an image of the current culture's language stands below the program's folder, with a leading separator.
+        /// </summary>
+        public static string GetTranslatedImagePath(string fileName)
+        {
+            return GetTranslatedImagePath(fileName, CultureInfo.CurrentCulture);
+        }
+
+        /// <summary>
+        /// Where an image of that culture's language stands below the program's folder, with a leading separator:
+        /// \Images\de-DE\file.gif; for U.S. English (1033), the images themselves: \Images\file.gif.
+        /// </summary>
+        public static string GetTranslatedImagePath(string fileName, CultureInfo culture)
+        {
+            string languageFolder = culture == null || culture.LCID == 1033 ? string.Empty : culture.Name + "\\";
+            return "\\Images\\" + languageFolder + fileName;
         }
     }
 }

@@ -1,5 +1,5 @@
 // UIHelper: missing from the first commit; written from its callers (the training window re-enables itself; the image
-// helpers free the bitmap handle the shell gave them). Windows calls, as the callers name them.
+// helpers free the bitmap handle the shell gave them; the loading splash brings itself to the front). Windows calls, as the callers name them.
 using System;
 using System.Runtime.InteropServices;
 
@@ -18,6 +18,28 @@ namespace ZALDETIA.CommonLibrary
 
         [DllImport("user32.dll")]
         private static extern int GetSystemMetrics(int nIndex);
+
+        /// <summary>The window a SetWindowPos places the window behind (hWndInsertAfter).</summary>
+        public enum HWND { Top = 0, Bottom = 1, TopMost = -1, NoTopMost = -2 }
+
+        [Flags]
+        public enum SWP : uint { NOSIZE = 0x0001, NOMOVE = 0x0002, SHOWWINDOW = 0x0040 }
+
+        [DllImport("user32.dll", EntryPoint = "SetWindowPos")]
+        private static extern bool SetWindowPosNative(IntPtr hWnd, IntPtr hWndInsertAfter, int x, int y, int cx, int cy, uint uFlags);
+
+        /// <summary>Changes the window's z-order, position or size; false where Windows' call is missing.</summary>
+        public static bool SetWindowPos(IntPtr hWnd, HWND hWndInsertAfter, int x, int y, int cx, int cy, SWP uFlags)
+        {
+            try
+            {
+                return SetWindowPosNative(hWnd, new IntPtr((int)hWndInsertAfter), x, y, cx, cy, (uint)uFlags);
+            }
+            catch (Exception ex) when (ex is DllNotFoundException || ex is EntryPointNotFoundException)
+            {
+                return false;
+            }
+        }
 
         /// <summary>The layouts the touch screens ask the on-screen keyboard for.</summary>
         public enum TouchKeyboardLayout { Default, Full, Numeric, AlphaNumeric, AlphaExtended, USEnglish }

@@ -16,5 +16,6 @@ namespace ZALDETIA.CommonLibrary
         View = 8,
         ImportUnit = 9,
         Vendo = 10,       
+        Unknown = None,
     }
 }

@@ -13,5 +13,7 @@ namespace ZALDETIA.CommonLibrary
         Default = 1, // Statuses are "Floating."  These can be referenced at anytime
         Final = 2, // Status that files are in.  Statuses are transactional; users can only be assigned a single final status 
         Remove = 3, // These statuses were removed from the table 
+        FirstStep = 4,
+        InProgress = 5,
     }
 }

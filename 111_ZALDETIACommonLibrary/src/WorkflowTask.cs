@@ -443,5 +443,14 @@ namespace ZALDETIA.CommonLibrary
                 reader.Close();
         }
         #endregion
+
+        /// <summary>
+        /// The QuoteWFTasks.Status values 121's workflow queries test, by their QuoteTaskStatuses value.
+        /// </summary>
+        public enum STATUS
+        {
+            CURRENT = QuoteTaskStatuses.NotStarted,
+            OVERDUE = QuoteTaskStatuses.Overdue
+        }
     }
 }

@@ -37,6 +37,23 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
     public class CopyClientResult
     {
+        public CopyClientResult() { }
+
+        public CopyClientResult(CopyClientOptions options, bool success)
+        {
+            this.Options = options;
+            this.Success = success;
+        }
+
+        /// <summary>A failed copy: Success stays false and the message tells why.</summary>
+        public CopyClientResult(CopyClientOptions options, string errorMessage)
+        {
+            this.Options = options;
+            this.ErrorMessage = errorMessage;
+        }
+
+        public CopyClientOptions Options { get; set; }
+        public string ErrorMessage { get; set; }
         public bool Success { get; set; }
         public ClientData NewClient { get; set; }
     }

@@ -16,10 +16,28 @@ namespace ZALDETIA.RemoteDataAccessSQL
         }
 
         public Guid ClientID { get; set; }
+
+        /// <summary>The user the delete runs for (RemoteDataAccessSQL.HardDeleteClientAsync).</summary>
+        public Guid UserId { get; set; }
+
+        /// <summary>With sync on, the keys a delete removes are kept for the sync messages.</summary>
+        public bool SyncEnabled { get; set; }
     }
 
     public class DeleteClientResult
     {
+        public DeleteClientResult() { }
+
+        public DeleteClientResult(DeleteClientOptions options)
+        {
+            this.Options = options;
+        }
+
+        public DeleteClientOptions Options { get; set; }
+        public string ErrorMessage { get; set; }
+        public List<KeyValuePair<string, int>> RecordsDeletedCounts { get; } = new List<KeyValuePair<string, int>>();
+        public List<DeleteClientSyncDeleteResult> SyncDeletedResults { get; } = new List<DeleteClientSyncDeleteResult>();
+
         public bool Success { get; set; }
 
         /// <summary>
@@ -43,5 +61,22 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// Starts as an empty list, so IDs can be added without a null check.
         /// </summary>
         public List<Guid> DeletedRecordIDs { get; set; } = new List<Guid>();
+
+        // HardDeleteClientAsync's names for the two above.
+        public int RecordsDeleted => RecordCount;
+        public List<Guid> SyncDeletedIDs => DeletedRecordIDs;
+    }
+
+    /// <summary>The keys a client delete removed from one table, for the sync messages.</summary>
+    public class DeleteClientSyncDeleteResult
+    {
+        public DeleteClientSyncDeleteResult(string tableName, List<Guid> deletedIDs)
+        {
+            this.TableName = tableName;
+            this.DeletedIDs = deletedIDs;
+        }
+
+        public string TableName { get; }
+        public List<Guid> DeletedIDs { get; }
     }
 }

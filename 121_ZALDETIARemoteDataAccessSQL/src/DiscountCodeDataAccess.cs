@@ -1,7 +1,6 @@
 using System;
 using System.Data.SqlClient;
 using ZALDETIA.CommonLibrary.NameValue;
-using CommonLibrary = ZALDETIA.CommonLibrary;
 using Newtonsoft.Json;
 using ZALDETIA.CommonLibrary;
 

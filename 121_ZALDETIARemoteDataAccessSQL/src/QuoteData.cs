@@ -2,8 +2,6 @@ using System;
 
 using WeltaRia.WebCommon;
 using ZALDETIA.CommonLibrary;
-using Quotation = ZALDETIA.CommonLibrary.Quotation;
-using Scheduling = ZALDETIA.CommonLibrary.Scheduling;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -38,7 +38,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 					{
 						if (dr.Read())
 						{
-							oNote.NoteType = base.GetClientNoteType((int)dr["NoteType"]);
+							oNote.NoteType = GetClientNoteType((int)dr["NoteType"]);
 
 							oNote.EntryDate = (DateTime)dr["EntryDate"];
 							oNote.ID = (Guid)dr["ID"];
@@ -164,7 +164,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 						{
 							ClientNote oNote = new ClientNote();
 
-							oNote.NoteType = base.GetClientNoteType((int)dr["NoteType"]);
+							oNote.NoteType = GetClientNoteType((int)dr["NoteType"]);
 
 							oNote.EntryDate = (DateTime)dr["EntryDate"];
 							oNote.ID = (Guid)dr["ID"];
@@ -202,7 +202,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 						{
 							ClientNote oNote = new ClientNote();
 
-							oNote.NoteType = base.GetClientNoteType((int)dr["NoteType"]);
+							oNote.NoteType = GetClientNoteType((int)dr["NoteType"]);
 							oNote.EntryDate = (DateTime)dr["EntryDate"];
 							oNote.ID = (Guid)dr["ID"];
 							oNote.Note = (string)dr["Note"];
@@ -233,7 +233,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
 							// TypeID is ClientNoteTypes.ID, the same key that the other readers
 							// take from ClientNotes.NoteType.
-							oNote.NoteType = base.GetClientNoteType((int)dr["TypeID"]);
+							oNote.NoteType = GetClientNoteType((int)dr["TypeID"]);
 							oNote.EntryDate = (DateTime)dr["EntryDate"];
 							oNote.ID = (Guid)dr["ID"];
 							oNote.Note = (string)dr["Note"];

@@ -16,7 +16,6 @@ using System.Data.SqlTypes;
 using System.Drawing.Text;
 using System.Globalization;
 
-using CommonLibrary = ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary;
 using IDALib = ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary.Brands;
@@ -757,9 +756,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 profile.Name = dataReader["Name"].ToString();
 
                             if (dataReader["StartDate"] != DBNull.Value)
-                                profile.StartDate = (DateTime?)dataReader["StartDate"];
+                                profile.StartDate = (DateTime)dataReader["StartDate"];
                             if (dataReader["EndDate"] != DBNull.Value)
-                                profile.EndDate = (DateTime?)dataReader["EndDate"];
+                                profile.EndDate = (DateTime)dataReader["EndDate"];
                             if (dataReader["MarkupType"] != DBNull.Value)
                                 profile.MarkupType = (MarkupTypes)Convert.ToInt32(dataReader["MarkupType"]);
 
@@ -806,9 +805,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 profile.Name = dataReader["Name"].ToString();
 
                             if (dataReader["StartDate"] != DBNull.Value)
-                                profile.StartDate = (DateTime?)dataReader["StartDate"];
+                                profile.StartDate = (DateTime)dataReader["StartDate"];
                             if (dataReader["EndDate"] != DBNull.Value)
-                                profile.EndDate = (DateTime?)dataReader["EndDate"];
+                                profile.EndDate = (DateTime)dataReader["EndDate"];
                             if (dataReader["MarkupType"] != DBNull.Value)
                                 profile.MarkupType = (MarkupTypes)Convert.ToInt32(dataReader["MarkupType"]);
                             }

@@ -11,8 +11,6 @@ using ZALDETIA.StockUnitDataAccess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.History;
-using Zaldetia.Authorization;
-using Calendar.Domain.DTO;
 using System.Text;
 using ZALDETIA.CommonLibrary.ABTesting;
 using WeltaRia.WebCommon;
@@ -441,23 +439,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                      reader["BrandID"] == DBNull.Value || reader["ImageLocation"] == DBNull.Value)
                                     continue;
 
-                                var overlayEntry = new ProdNodeImageOverlay
-                                {
-                                    TreeNodeId = Convert.ToInt32(reader["TreeNodeID"]),
-                                    TreeNodeType = Convert.ToInt32(reader["TreeNodeType"]),
-                                    BrandId = Convert.ToInt32(reader["BrandID"])
-                                };
+                                var overlayEntry = new ProdNodeImageOverlay(Convert.ToInt32(reader["BrandID"]), Convert.ToInt32(reader["TreeNodeID"]),
+                                    (InTreeTypes)Convert.ToInt32(reader["TreeNodeType"]), new List<IImageOverlay>());
 
-                                overlayEntry.ImagePath = Convert.ToString(reader["ImageLocation"]);
-                                if (reader["StartDate"] == DBNull.Value)
-                                    overlayEntry.StartDate = null;
-                                else
-                                    overlayEntry.StartDate = Convert.ToDateTime(reader["StartDate"]);
-
-                                if (reader["EndDate"] == DBNull.Value)
-                                    overlayEntry.EndDate = null;
-                                else
-                                    overlayEntry.EndDate = Convert.ToDateTime(reader["EndDate"]);
+                                // A missing start or end date leaves the image shown from the beginning or without end.
+                                DateTime startDate = reader["StartDate"] == DBNull.Value ? DateTime.MinValue : Convert.ToDateTime(reader["StartDate"]);
+                                DateTime endDate = reader["EndDate"] == DBNull.Value ? DateTime.MaxValue : Convert.ToDateTime(reader["EndDate"]);
+                                overlayEntry.AddImageOverlay(new ImageOverlay(Convert.ToString(reader["ImageLocation"]), startDate, endDate));
 
                                 overlayList.Add(overlayEntry);
                             }

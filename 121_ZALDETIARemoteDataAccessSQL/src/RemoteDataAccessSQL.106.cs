@@ -1,3 +1,4 @@
+using ZALDETIA.DealerIntegration.Framework;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -11,7 +12,6 @@ using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
 using WeltaRia.WebCommon.Encryption;
-using LogUtility;
 using Newtonsoft.Json.Linq;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 

@@ -1,5 +1,6 @@
 #region Using directives
 
+using ZALDETIA.DealerIntegration.Framework;
 using System;
 using System.ComponentModel;
 using System.Collections.Generic;
@@ -15,47 +16,23 @@ using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using CommonLibrary.i360.DealerLinkSetup;
-using CommonLibrary.i360.EmailTemplates;
 using System.Text;
 
 
 using ZALDETIA.CommonLibrary.DealerVendor;
 using ZALDETIA.History;
-using Paradigm.Reporting.Framework.Core.SharedTypes.Reporting;
 using System.Xml.Serialization;
 
 
 
 using ZALDETIA.RemoteDataAccess;
 
-using Metrics.Core;
-using CarrierModelResponseLibrary.ChassisModelDefinition;
-using OrderCheckUtility;
-using OrderCheckUtility.EntityLayer.OrderCheckObject;
-using OrderCheckUtility.EntityLayer.OrderCheckObject.CrateTolerance;
-using OrderCheckUtility.EntityLayer.OrderCheckObject.EstimatedDates;
-using OrderModule_ClassLibrary.OrderDefinition;
-using OrderModule_ClassLibrary.OrderDefinition.CrateTolerance;
-using OrderModule_ClassLibrary.ShipmentType.Container;
-using OrderModule_ClassLibrary.ShipmentType.RegularLoad;
-using UnitConfigurationDataAccess;
-using com.i360.billing.service.definition.v1.domain.data;
-using Mapster;
 
 
-using com.i360.billing.service.definition.v1.domain.data;
 
-using Mapster;
 
-using Metrics.Core;
 
-using OrderCheckUtility;
-using OrderCheckUtility.EntityLayer.OrderCheckObject;
-using OrderCheckUtility.EntityLayer.OrderCheckObject.CrateTolerance;
-using OrderCheckUtility.EntityLayer.OrderCheckObject.EstimatedDates;
 
-using Paradigm.Reporting.Framework.Core.SharedTypes.Reporting;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Inventory;
@@ -63,31 +40,16 @@ using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 
 
-using Grpc.Core;
-using grpcservicelibraries.Grpc.CommonServices;
-using grpcservicelibraries.Grpc.StockUnitServices;
-using grpcservicelibraries.Grpc.UnitServices;
-using com.i360.cattleclass.service.definition.v1.domain.data;
 using System.Linq;
 
 
-using i360.factoryscheduling3.ServiceLibrary;
-using grpcservicelibraries.Grpc.QueueServices;
 
-using unitConfiguration = grpcservicelibraries.Grpc.UnitConfigurationServices;
 using System.Runtime.CompilerServices;
 using Newtonsoft.Json;
-using OrderPaymentContract = com.i360.billing.service.definition.v1.domain.data;
-using OrderPaymentServiceContract = com.i360.billing.service.definition.v1.service;
-using OrderPaymentEnum = com.i360.billing.service.definition.v1.domain.enums;
-using StockUnitDataAccess;
 
 
 
 
-using necoIntegrationContract = com.i360.integration.definition.neco.v1.domain.data;
-using NecoContract = com.i360.integration.definition.neco.v1.service;
-using com.i360.carinventory.service.definition.v1.domain.data;
 using System.Windows.Forms.PropertyGridInternal;
 #endregion
 

@@ -7,14 +7,12 @@ using System.Drawing.Imaging;
 using ZALDETIA.ApplicationConfiguration; 
 using ZALDETIA.IDataAccess;
 using WeltaRia.WebCommon;
-using WeltaRiaWebServicesCommon;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.StockUnitDataAccess;
 using ZALDETIA.CommonLibrary.Scheduling;
 using FENMERO.ParadigmSqlRetry;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using HistoryService;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -177,113 +177,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
             }
         }
 
-        public async Task<CopyClientResult> CopyClientAsync(CopyClientOptions copyOptions, Guid userId)
-        {
-            // nothing to do
-            if (copyOptions == null || copyOptions.NewClientID == Guid.Empty || copyOptions.CopyClientID == Guid.Empty)
-                return null;
-
-            var result = new CopyClientResult();
-            var newClientID = copyOptions.NewClientID;
-            var copyClientID = copyOptions.CopyClientID;
-
-            var marsEnabled = IsMultipleActiveResultSetsEnabled(m_oRetry.ConnectionString) ?? false;
-
-            // The stored procedure and all user permission updates run in one retried transaction,
-            // so a retry starts again from the stored procedure call.
-            result.Success = await m_oRetry.ExecuteWithRetryAsync(async (conn, tran) =>
-            {
-                var success = false;
-                using (SqlCommand cmd = new SqlCommand("[dbo].[addnewclient]", conn, tran)
-                {
-                    CommandType = CommandType.StoredProcedure,
-                    CommandTimeout = CommandTimeOut
-                })
-                {
-                    CreateParams(cmd, "@NEW_ClientID", SqlDbType.UniqueIdentifier, newClientID);
-                    CreateParams(cmd, "@OLD_ClientID", SqlDbType.UniqueIdentifier, copyClientID);
-
-                    CreateParams(cmd, "@CopyCurrentBrands", SqlDbType.Bit, copyOptions.CopyCurrentBrands);
-                    CreateParams(cmd, "@CopyDiscounts", SqlDbType.Bit, copyOptions.CopyDiscounts);
-                    CreateParams(cmd, "@CopyContacts", SqlDbType.Bit, copyOptions.CopyContacts);
-                    CreateParams(cmd, "@CopyMetadata", SqlDbType.Bit, copyOptions.CopyMetadata);
-                    CreateParams(cmd, "@CopyAddresses", SqlDbType.Bit, copyOptions.CopyAddresses);
-                    CreateParams(cmd, "@CopyExchangeRates", SqlDbType.Bit, copyOptions.CopyExchangeRates);
-
-                    await cmd.ExecuteNonQueryAsync();
-                    success = true;
-                }
-
-                // Users are read with the new client's ID, so only users the stored procedure has
-                // already linked to the new client get their permissions refreshed.
-                if (success && copyOptions.CopyUsers)
-                {
-                    UsersGetAllFilter filter = new UsersGetAllFilter()
-                    {
-                        ClientID = newClientID
-                    };
-
-                    var users = GetAllUsers(filter, conn, tran);
-
-                    foreach (var user in users)
-                    {
-                        var permissionUpdateParams = new List<SqlParameter>();
-
-                        permissionUpdateParams.Add(new SqlParameter() { ParameterName = "@UserID", SqlDbType = SqlDbType.UniqueIdentifier, Value = user.UserID });
-
-                        //The calling procedure will update permissions     
-                        var useInheritedPermissions = RoleDataAccess.GetEffectiveGroupPermissions(Enums.ePermissionTarget.CompanyUser, new HierarchyFilter(user.GetHierarchyReference()), conn, tran)
-                            .Any(p => p.Value.PermissionID == DataPermissions.InheritPermissions.Global.PermissionID);
-                        permissionUpdateParams.Add(new SqlParameter() { ParameterName = "@useInheritedPermissions", SqlDbType = SqlDbType.Bit, Value = useInheritedPermissions });
-
-                        await UpdateUserPermissionsHelper(permissionUpdateParams, conn, tran);
-
-                        //Now update permissions for approval roles
-                        var updatePermissions = await UpsertApprovalRoleToUserWithRetryAsync(
-                            new Approvals.RoleToUserFilter() { UserID = user.UserID },
-                            conn, tran);
-                    }
-                }
-
-                return success;
-            });
-
-            if (result.Success)
-            {
-                // The client is read back and the ERP is notified only after the transaction
-                // returns, so a rolled-back copy never sends data out.
-                result.NewClient = GetClientData(newClientID);
-
-                // Send Client Data to ERP      on / off
-                if (AppConfig?.DataSyncConfiguration?.SyncClientDataToERP == true)
-                {
-                    SendClientUpdate(result.NewClient);
-
-                    // The second list is empty, which sends only additions and no removals for a
-                    // newly created client.
-                    SendClientToSalesRepUpdate(newClientID,
-                        new NameValue.NameGUIDList(GetSalesPeople(newClientID).ConvertAll(s => { return new NameValue.NameGUID() { ID = s.SalesRepID, Name = s.RepName }; })),
-                        new List<Guid>()
-                    );
-
-                    // Only pay terms with IsClientAssociated set are sent; terms that are merely
-                    // available are left out.
-                    SendClientsToPayTermsUpdate(newClientID,
-                        new NameValue.NameGUIDList(GetPayTerms(newClientID).Where(x => x.IsClientAssociated == true).ToList().ConvertAll(x => { return new NameValue.NameGUID() { ID = x.PayTermsID, Name = x.PayTermsCode }; })),
-                        new List<Guid>()
-                    );
-
-                    foreach (DataRow dr in GetDiscountInfoForClient(newClientID).Tables[0].Rows)
-                    {
-                        // A null PresetDiscountID is sent as Guid.Empty, not as null.
-                        SendClientDiscountUpdate(newClientID, (Guid)dr["DiscountID"], dr.IsNull("PresetDiscountID") ? Guid.Empty : (Guid)dr["PresetDiscountID"],
-                            Convert.ToSingle(dr["DiscountPercent"]));
-                    }
-                }
-            }
-
-            return result;
-        }
 
         public async Task<DeleteClientResult> DeleteClientAsync(DeleteClientOptions options)
         {
@@ -403,7 +296,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         // Collects the column names of the OUTPUT result, because tables differ in
                         // which key column they have and GetOrdinal would throw on a name the
                         // result lacks.
-                        var cols = Range(0, reader.FieldCount).Select(reader.GetName).ToList();
+                        var cols = Enumerable.Range(0, reader.FieldCount).Select(reader.GetName).ToList();
 
                         // A ClientShipAddyID column takes precedence over PrimaryKeyGuidColumn; a
                         // table with neither still gets an entry in the results, with an empty ID

@@ -4,7 +4,6 @@ using System.Data.SqlClient;
 using System.Data.SqlTypes;
 using WeltaRia.WebCommon;
 
-using CommonLibrary;
 
 using FENMERO.ParadigmSqlRetry.SqlServer;
 

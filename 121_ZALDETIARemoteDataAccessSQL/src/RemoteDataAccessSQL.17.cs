@@ -6,7 +6,6 @@ using ZALDETIA.History;
 using ZALDETIA.IDataAccess;
 using WeltaRia;
 using ZALDETIA.StockUnitDataAccess;
-using LogUtility;
 using Microsoft.SqlServer.Server;
 using System;
 using System.Data;

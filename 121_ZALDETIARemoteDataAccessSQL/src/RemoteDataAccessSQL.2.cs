@@ -16,7 +16,6 @@ using ZALDETIA.UpdatePKBusinessLogic;
 using WeltaRia.WebCommon;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.SeparationMode;
-using LogUtility;
 using Newtonsoft.Json;
 
 namespace ZALDETIA.RemoteDataAccessSQL

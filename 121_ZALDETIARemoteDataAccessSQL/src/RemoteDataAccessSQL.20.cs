@@ -9,7 +9,6 @@ using System.Linq;
 using System.Net.Mail;
 using System.Net.NetworkInformation;
 using Newtonsoft.Json.Linq;
-using LogUtility;
 using ZALDETIA.CommonLibrary;
 using ResourceSchedulingClassLibrary;
 using FENMERO.ParadigmSqlRetry.SqlServer;
@@ -20,7 +19,6 @@ using System.Net.Http.Headers;
 using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.IDataAccess;
 using System.Security.Policy;
-using CommonLibrary;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

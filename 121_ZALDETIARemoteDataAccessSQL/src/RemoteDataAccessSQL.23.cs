@@ -1,3 +1,4 @@
+using ZALDETIA.User;
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -99,7 +100,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             oFQD.ID = (ID == Guid.Empty) ? Guid.NewGuid() : ID;
                             oFQD.FaxWebServiceID = dr["FaxWebServiceID"] == DBNull.Value ? Guid.Empty : (Guid)dr["FaxWebServiceID"];
                             oFQD.FaxID = dr["FaxID"] == DBNull.Value ? string.Empty : (string)dr["FaxID"];
-                            oFQD.FaxStatus = dr["Fax_Status"] == DBNull.Value ? 0 : (Int32)dr["Fax_Status"];
+                            oFQD.FaxStatus = (FaxStatuses)(dr["Fax_Status"] == DBNull.Value ? 0 : (Int32)dr["Fax_Status"]);
                             oFQD.History = dr["History"] == DBNull.Value ? string.Empty : (string)dr["History"];
                             oFQD.FaxNumber = dr["FaxNumber"] == DBNull.Value ? string.Empty : (string)dr["FaxNumber"];
                             oFQD.FileName = dr["FileName"] == DBNull.Value ? string.Empty : (string)dr["FileName"];
@@ -229,7 +230,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             oFQD.ID = (Guid)dr["ID"];
                             oFQD.FaxWebServiceID = (Guid)dr["FaxWebServiceID"];
                             oFQD.FaxID = (string)dr["FaxID"];
-                            oFQD.FaxStatus = (Int32)dr["Fax_Status"];
+                            oFQD.FaxStatus = (FaxStatuses)(Int32)dr["Fax_Status"];
                             oFQD.History = (string)dr["History"];
                             oFQD.FaxNumber = (string)dr["FaxNumber"];
                             oFQD.FileName = (string)dr["FileName"];
@@ -757,7 +758,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     // It stops the ship-to address fax from also being marked as the default.
                     var defaultFaxTieBreaker = false;
 
-                    foreach (ClientContact Contact in GetClientContacts(gClientID, true, conn))
+                    foreach (ClientContact Contact in GetClientContacts(gClientID, true, conn, null))
                     {
                         if (!string.IsNullOrEmpty(Contact.Fax))
                         {
@@ -781,7 +782,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     // Guid.Empty the list holds client contacts only.
                     if (gClientShipAddressID != Guid.Empty)
                     {
-                        foreach (ClientContact Contact in GetClientContacts(gClientShipAddressID, false, conn))
+                        foreach (ClientContact Contact in GetClientContacts(gClientShipAddressID, false, conn, null))
                         {
                             if (!string.IsNullOrEmpty(Contact.Fax))
                             {

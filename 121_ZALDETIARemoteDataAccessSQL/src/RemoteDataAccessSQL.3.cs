@@ -88,7 +88,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     // The web machine ID and its display name are passed in, presumably so the
                     // procedure can label entries for that machine, which may have no row of its
                     // own.
-                    cmdList.Parameters.AddWithValue("@WebCenterpointMachineID", ZALDETIA.User.clsMachine.WEB_CENTERPOINT_MACHINE_ID);
+                    cmdList.Parameters.AddWithValue("@WebCenterpointMachineID", ZALDETIA.AutoloaderLib.Shared.clsMachine.WEB_CENTERPOINT_MACHINE_ID);
                     cmdList.Parameters.AddWithValue("@WebCenterpointMachineName", CommonLibraryResources.Strings.WebCenterpointMachineName);
 
                     using (SqlDataReader reader = cmdList.ExecuteReader())
@@ -368,7 +368,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 }
                 // Runs in the same transaction as the save, so the vendor change and the users'
                 // update time commit or roll back together.
-                UpdateUsersLastServerUpdate(conn, false, transaction: trans);
+                UpdateUsersLastServerUpdate(conn, false, trans: trans);
             });
         }
 
@@ -390,7 +390,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             {
                                 ID = reader.GetInt32(0),
                                 Name = reader.GetString(1),
-                                Status = reader.GetInt32(2)
+                                Status = (DealerVendor.DealerVendorStatus)reader.GetInt32(2)
                             });
                         }
                         return ret;
@@ -458,14 +458,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             {
                                 ID = reader.GetInt32(0),
                                 Name = reader.GetString(1),
-                                Status = reader.GetInt32(2),
-                                IconComp = reader.GetSqlBinary(3),
-                                Type = reader.GetInt16(4),
+                                Status = (DealerVendor.DealerVendorStatus)reader.GetInt32(2),
+                                IconComp = reader.GetSqlBinary(3).Value,
+                                Type = (DealerVendor.DealerVendorType)reader.GetInt16(4),
                                 User_ID = uid,
                                 UserName = username,
                                 Password = password,
                                 InstallLocation = location,
-                                EnableCaching = caching,
+                                EnableCaching = caching != 0,
                                 CachePriority = priority
                             });
                         }

@@ -16,10 +16,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.History;
 using ZALDETIA.IDataAccess;
-using Calendar;
-using Common;
-using LogUtility;
-using StockUnitDataAccessAdapter;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
 #endregion
@@ -666,7 +662,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // Anything other than exactly one match, either none or several, returns null.
                 if (childquotes.Count == 1)
                 {
-                    return childquotes[0];
+                    return (QuoteRelationShip)childquotes[0];
                 }
 
                 return null;

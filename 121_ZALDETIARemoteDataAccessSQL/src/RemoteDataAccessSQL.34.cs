@@ -6,7 +6,6 @@ using System.Linq;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
-using LogUtility;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -1,3 +1,4 @@
+using ZALDETIA.IDataAccess;
 using System;
 using System.Text;
 using System.Data;
@@ -14,14 +15,11 @@ using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.History;
 
 
-using IxUoW.v1.Contract.StockUnit;
-using IxUoW.v1.Client.StockUnit;
 
 using FENMERO.UnitConfigurationDataAccess;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 
 using WeltaRia.WebCommon;
-using UPKData.UpdatePKBusinessLogic;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

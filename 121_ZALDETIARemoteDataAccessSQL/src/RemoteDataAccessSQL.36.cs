@@ -62,7 +62,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // A line canceled before it was ever saved has no inventory to release; it is only
                 // marked canceled for manufacturing.
                 if (!existingLine.LineExists)
-                    lineItem.ManufacturingStatus = CommonLibrary.Scheduling.ScheduledStatus.Canceled;
+                    lineItem.ManufacturingStatus = (int)CommonLibrary.Scheduling.ScheduledStatus.Canceled;
             }
             // This should never happen but if it ends up being an occassional problem then this will mask it from the user.
             else if (existingLine.ManufacturingStatus == CommonLibrary.Scheduling.ScheduledStatus.Canceled)

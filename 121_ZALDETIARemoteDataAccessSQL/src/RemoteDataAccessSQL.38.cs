@@ -16,7 +16,6 @@ using FENMERO.ParadigmSqlRetry.SqlServer;
 using System.Runtime.InteropServices;
 using System.Security.Cryptography.X509Certificates;
 using ZALDETIA.User;
-using StockUnitDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {
@@ -45,7 +44,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // Only callers who ask for test configurators and also hold the InternalTestPK
                 // right see every version type; everyone else is limited to versions whose pktype
                 // is 0, 3 or null.
-                if (IncludeTestPK && UserSecurityParser.ValidateSecurity(base.GetUserSecurity(), "InternalTestPK"))
+                if (IncludeTestPK && UserSecurityParser.ValidateSecurity(GetUserSecurity(), "InternalTestPK"))
                 {
                     strSQL = "SELECT     Configurators.ConfiguratorID, Configurators.ConfiguratorName, Configurators.ConfiguratorType, Configurators.AssemblyName, ";
                     strSQL += " Configurators.ClassName, Configurators.LastUpdateCheck, Configurators.TTL, Versions.Version, Versions.VersionID, ";

@@ -22,7 +22,6 @@ using UpdatePK = ZALDETIA.UpdatePKBusinessLogic;
 using ZALDETIA.ApplicationConfiguration;
 using Newtonsoft.Json;
 using ZALDETIA.CommonLibrary.Quotation;
-using LogUtility;
 
 
 namespace ZALDETIA.RemoteDataAccessSQL

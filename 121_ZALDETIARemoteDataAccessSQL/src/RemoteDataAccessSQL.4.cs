@@ -711,12 +711,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                         if (searchFields != null)
                         {
-                            foreach (NameValuePairs oNVP in searchFields)
+                            foreach (SqlSearch oNVP in searchFields)
                             {
-                                // Each search pair becomes a parameter named by its Identifier.
+                                // Each search pair becomes a parameter named by its FieldName.
                                 // Those names must match the procedure's parameters, and a
                                 // duplicate name fails the command.
-                                oCommand.Parameters.Add(new SqlParameter(oNVP.Identifier, SearchString(oNVP.Value)));
+                                oCommand.Parameters.Add(new SqlParameter(oNVP.FieldName, SearchString(oNVP.Search)));
                             }
                         }
 

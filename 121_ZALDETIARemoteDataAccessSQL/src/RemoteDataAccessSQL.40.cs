@@ -7,7 +7,6 @@ using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using BaseCampIntegrationLibrary;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -619,8 +619,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     foreach (QuoteWFInfo quote in list)
                     {
                         quote.Notifications = GetNotificationsForQuote(quote.QuoteID, conn);
-                        quote.Tasks = GetQuoteTasksForQuote(quote.QuoteID, conn);
-                        quote.TaskLinks = GetQuoteTaskLinksForQuote(quote.QuoteID, conn);
+                        quote.Tasks.Clear();
+                        quote.Tasks.AddRange(GetQuoteTasksForQuote(quote.QuoteID, conn));
+                        quote.TaskLinks.Clear();
+                        quote.TaskLinks.AddRange(GetQuoteTaskLinksForQuote(quote.QuoteID, conn));
                         quote.Steps = GetStepsForQuote(quote.QuoteID, conn);
                         // UpdateLinks runs after tasks and links have both been loaded, since it
                         // needs both lists.

@@ -327,8 +327,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     // Notifications and tasks are both loaded before UpdateTaskReferences runs,
                     // because each notification is resolved against the task list.
                     oInfo.Notifications = GetNotificationsForQuote(oInfo.QuoteID, pplusConn);
-                    oInfo.Tasks = GetQuoteTasksForQuote(oInfo.QuoteID, pplusConn);
-                    oInfo.TaskLinks = GetQuoteTaskLinksForQuote(oInfo.QuoteID, pplusConn);
+                    oInfo.Tasks.Clear();
+                    oInfo.Tasks.AddRange(GetQuoteTasksForQuote(oInfo.QuoteID, pplusConn));
+                    oInfo.TaskLinks.Clear();
+                    oInfo.TaskLinks.AddRange(GetQuoteTaskLinksForQuote(oInfo.QuoteID, pplusConn));
                     oInfo.Steps = GetStepsForQuote(oInfo.QuoteID, pplusConn);
                     
                     foreach (Notification oNotification in oInfo.Notifications)

@@ -5,7 +5,6 @@ using System.Data.SqlClient;
 using System.Text;
 
 using ZALDETIA.IDataAccess;
-using WeltaRiaWebService;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
@@ -471,10 +470,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
             {
                 using (SqlCommand myCommand = new SqlCommand("UpdateClientToMPInvoiceReport", conn, trans))
                 {
-                    base.CreateParams(myCommand, "@ClientID", SqlDbType.UniqueIdentifier, clientID);
+                    CreateParams(myCommand, "@ClientID", SqlDbType.UniqueIdentifier, clientID);
                     // reportID must parse as an integer, otherwise Convert.ToInt32 throws before
                     // the command runs; a null reportID becomes 0.
-                    base.CreateParams(myCommand, "@ReportID", SqlDbType.Int, Convert.ToInt32(reportID));
+                    CreateParams(myCommand, "@ReportID", SqlDbType.Int, Convert.ToInt32(reportID));
                     myCommand.CommandType = CommandType.StoredProcedure;
                     myCommand.CommandTimeout = RemoteDataAccessSQL.CommandTimeOut;
                     myCommand.ExecuteNonQuery();

@@ -9,7 +9,6 @@ using System.Xml.Serialization;
 using System.Windows.Forms;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary;
-using ResourceScheduling;
 using System.Transactions;
 using WeltaRia;
 using System.Net.Http;
@@ -21,7 +20,6 @@ using System.Text.Json.Serialization;
 using System.Text.Json;
 
 using ZALDETIA.CommonLibrary.NameValue;
-using CommonLibrary.Error_Handling.Base_Classes;
 
 // <summary>
 // RemoteDataAccessSQL
@@ -112,7 +110,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 foreach (DiscountCode iNV in oLI.DiscountCodes)
                 {
                     string DiscountCode = iNV.Name;
-                    List<string> PricingModifiers = iNV.GetPricingModifiers();
+                    List<string> PricingModifiers = iNV.GetPricingModifiers().ToList();
 
                     foreach (string priceMod in PricingModifiers)
                     {

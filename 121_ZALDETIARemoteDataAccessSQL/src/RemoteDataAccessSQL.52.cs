@@ -14,7 +14,6 @@ using ZALDETIA.CommonLibrary.Quotation;
 using System.Linq;
 using ZALDETIA.CommonLibrary.Preferences;
 using System.Text;
-using UnitConfigurationDataAccess;
 using System.Runtime.Caching;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -12,9 +12,7 @@ using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.ApplicationConfiguration;
 using WeltaRia;
 using System.Linq;
-using HistoryService;
 using ResourceSchedulingClassLibrary;
-using UnitConfigurationDataAccess;
 using ZALDETIA.CommonLibrary.Scheduling;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -863,7 +863,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             if (oQD.LastQuoteHeaderChange > DateTime.MinValue)
                 cmd.Parameters.Add("@LastQuoteHeaderChange", SqlDbType.DateTime).Value = existingData.ServerTime;
             cmd.Parameters.Add("@TotalSurtax", SqlDbType.Money).Value = oQD.TotalSurtaxAmt;
-            if (oQD.WorkflowQueueQuoteStatus == QuoteStatus.None)
+            if (oQD.WorkflowQueueQuoteStatus == (int)QuoteStatus.None)
             {
                 cmd.Parameters.Add("@WorkflowQueueStatus", SqlDbType.TinyInt).Value = DBNull.Value;
             }

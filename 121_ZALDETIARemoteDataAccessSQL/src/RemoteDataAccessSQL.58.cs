@@ -15,7 +15,6 @@ using ZALDETIA.StockUnitDataAccess;
 using System.Linq.Expressions;
 using System.Runtime.CompilerServices;
 using System.Xml.Serialization;
-using StockUnitRules;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -26,11 +26,9 @@ using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.IDataAccess;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using BaseCampIntegrationLibrary.Classes;
 
 using WeltaRia.WebCommon;
 
-using UpdatePK.BusinessLogic;
 
 using MessageOfTheDay = ZALDETIA.CommonLibrary.MessageOfTheDay;
 

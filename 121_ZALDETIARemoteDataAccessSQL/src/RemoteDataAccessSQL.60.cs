@@ -1,3 +1,4 @@
+using ZALDETIA.IDataAccess;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;

@@ -7,7 +7,6 @@ using System.Text;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.User;
-using LogUtility;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary.NameValue;
 using FENMERO.ParadigmSqlRetry.SqlServer;

@@ -585,7 +585,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                  // and charges is on and AppConfig is present.
                  if (AppConfig != null && AppConfig.DataSyncConfiguration.SyncDiscountsAndChargesDataToERP)
                  {
-                     string json = JsonConvert.SerializeObject(new { ID = creditMemoType.ID, Name = creditMemoType.Name }, new JsonSerializerSettings() { Formatting = Formatting.Indented });
+                     string json = JsonConvert.SerializeObject(new { ID = creditMemoType.ID, Name = creditMemoType.Name }, new JsonSerializerSettings() { Formatting = Newtonsoft.Json.Formatting.Indented });
                      SendUpdateMessage(SeparationMode.ApiMessageKeyType.CreditMemoTypeApi, creditMemoType.ID.ToString(), "fenmero/v1/creditmemotype", json, "POST");
                  }
 

@@ -142,7 +142,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             var oVendor = new VendorLimitedInfo();
                             // A null VendorID would give an empty string here, and Guid.Parse
                             // would throw on it.
-                            oVendor.ID = Guid.Parse(oReader["VendorID"].ToString());
+                            oVendor.VendorID = Guid.Parse(oReader["VendorID"].ToString());
                             oVendor.Name = oReader["Name"].ToString();
                             oVendor.VendorNumber = oReader["VendorNumber"].ToString();
                             oVendor.ListDisplay = oReader["ListDisplay"].ToString();

@@ -1046,7 +1046,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				//
 				// Promotional Customer Pricing
 				//
-				oQD.CustomerPriceItems = GetQuoteCustomerPriceItems(oQD.ClientID, oQD.QuotationID, pplusConn, DateTime.Today);                
+				oQD.CustomerPriceItems = GetQuoteCustomerPriceItems(oQD.ClientID, oQD.QuotationID, pplusConn, DateTime.Today, null);                
 			}
 			// Callers get false when the quote row was not found. Any SQL or conversion exception
 			// is not caught here and reaches the caller after the reader and command have been

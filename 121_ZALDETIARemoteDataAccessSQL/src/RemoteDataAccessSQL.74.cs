@@ -14,10 +14,7 @@ using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.LocalDataAccess;
 using ZALDETIA.StockUnitDataAccess;
-using CommonLibrary.Media;
-using Zalvarel.Logic.ES.v1.ESManager;
 using ResourceSchedulingDataAccess;
-using NameValue = ZALDETIA.CommonLibrary.NameValue;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -14,7 +14,6 @@ using System.Runtime.InteropServices;
 using System.Drawing.Imaging;
 using System.Net.Http;
 using Newtonsoft.Json;
-using BaseCampIntegrationLibrary;
 using ZALDETIA.StockUnitDataAccess;
 using System.Windows.Forms;
 

@@ -9,9 +9,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using FenmeroHistory;
-using FENMEROLogger;
-using BatchElite.Calculator.OrderCalculator;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -7,7 +7,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.StockUnitDataAccess;
-using StockUnitDataAccess;
 using System.Linq;
 using FENMERO.ParadigmSqlRetry.SqlServer;
 

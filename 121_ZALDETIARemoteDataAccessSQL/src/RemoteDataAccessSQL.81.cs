@@ -346,7 +346,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     // digit written below.
                     if (UseUnitConfigHashing)
                     {
-                        EnsureUnitDrawingHashEntryExists(drawing.UnitDrawingHashCode, drawing.UnitDrawingHashCheckDigit, drawing.SerializedDrawingPrimesNative, CommandTimeOut);
+                        EnsureUnitDrawingHashEntryExists(drawing.UnitDrawingHashCode, drawing.UnitDrawingHashCheckDigit, drawing.SerializedDrawingPrimesNative, CommandTimeOut, null, 0);
                         row["UnitDrawingComp"] = System.DBNull.Value;
                     }
                     else if (drawing.SerializedDrawingPrimesNative != null && drawing.SerializedDrawingPrimesNative.Length != 0)

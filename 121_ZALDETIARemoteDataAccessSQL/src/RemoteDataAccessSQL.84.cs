@@ -197,7 +197,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                         oCI.InstallerName = (string)reader["InstallerName"];
 
                                     if (reader["Charge"] != System.DBNull.Value)
-                                        oCI.Charge = System.Convert.ToDecimal(reader["Charge"]);
+                                        oCI.Charge = System.Convert.ToDouble(reader["Charge"]);
 
                                     if (reader["CustomerCharge"] != System.DBNull.Value)
                                         oCI.CustomerCharge = System.Convert.ToInt32(reader["CustomerCharge"]);
@@ -206,7 +206,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                         oCI.ManufacturerCharge = System.Convert.ToInt32(reader["ManufacturerCharge"]);
 
                                     if (reader["InstallerType"] != System.DBNull.Value)
-                                        oCI.InstallerType = System.Convert.ToInt32(reader["InstallerType"]);
+                                        oCI.InstallerType = (CommonLibrary.InstallationLineType)System.Convert.ToInt32(reader["InstallerType"]);
 
                                     oList.Add(oCI);
                                 }

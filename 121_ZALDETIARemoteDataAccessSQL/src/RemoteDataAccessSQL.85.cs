@@ -5,7 +5,6 @@ namespace ZALDETIA.RemoteDataAccessSQL
 	using System.Data.SqlClient;
 	using System;
 	using System.IO;
-	using Paradigm.Utility;
 	using ZALDETIA.CommonLibrary;
 	using ZALDETIA.CommonLibrary.Quotation;
     using System.Collections.Generic;
@@ -13,20 +12,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
     using System.Data.Sql;
 	using System.Windows.Forms;
 	using System.Security.Cryptography;
-	using Paradigm.ApplicationConfiguration;
 	using ZALDETIA.ApplicationConfiguration;
-	using Paradigm.ApplicationConfiguration.DataAccessObjects;
-	using Paradigm.ApplicationConfiguration.Utilities;
-	using Paradigm.ApplicationConfiguration.DataObjects;
     using System.Net.Http;
     using System.Net.NetworkInformation;
     using System.Data.SqlTypes;
 
-    using Paradigm.UnitConfiguration.DataAccess.DataAccessSQL.Reports;
-    using Paradigm.UnitConfiguration.DataAccess.DataAccessSQL;
-    using Paradigm.UnitConfiguration.DataAccess.SAA;
     using FENMERO.ParadigmSqlRetry.SqlServer;
-    using Calendar;
 
     #endregion
 

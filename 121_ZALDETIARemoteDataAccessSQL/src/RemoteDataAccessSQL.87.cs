@@ -485,7 +485,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 int[] count = new int[1];
                 count[0] = maxVersion;
 
-                ZALDETIA.CommonLibrary.Brands.PKBrandDependenciesList dependencies =
+                ZALDETIA.AutoloaderLib.PKBrandDependenciesList dependencies =
                 GetUsedPKVersions(GetConfiguratorID(CommonLibrary.ConfiguratorTypes.PKConfigurator),
                 count, new List<int>(), GetBrandIDs(), conn, trans);
                 #endregion
@@ -509,8 +509,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         continue;
                     }
 
-                    ZALDETIA.CommonLibrary.Brands.PKBrandDependencies version = 
-                    dependencies.Find(delegate(ZALDETIA.CommonLibrary.Brands.PKBrandDependencies obj)
+                    ZALDETIA.AutoloaderLib.PKBrandDependencies version = 
+                    dependencies.Find(delegate(ZALDETIA.AutoloaderLib.PKBrandDependencies obj)
                     {
                         return obj.PKVersion == Convert.ToInt32(oBrandVersionRow["BrandPKVersion"]);
                     });
@@ -574,11 +574,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <param name="versionsToCheck">The versions to check.</param>
         /// <param name="brandSpecific">if set to <c>true</c> [brand specific].</param>
         /// <returns></returns>
-        public override ZALDETIA.CommonLibrary.Brands.PKBrandDependenciesList GetPKVersionsForPurge(List<Int32> versionsToCheck, bool brandSpecific)
+        public override ZALDETIA.AutoloaderLib.PKBrandDependenciesList GetPKVersionsForPurge(List<Int32> versionsToCheck, bool brandSpecific)
         {
             return m_oRetry.ExecuteWithRetry(conn =>
                 {
-                    ZALDETIA.CommonLibrary.Brands.PKBrandDependenciesList returnVersions = new ZALDETIA.CommonLibrary.Brands.PKBrandDependenciesList();
+                    ZALDETIA.AutoloaderLib.PKBrandDependenciesList returnVersions = new ZALDETIA.AutoloaderLib.PKBrandDependenciesList();
 
                     DataSet ds = new DataSet();
 
@@ -614,7 +614,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                     {
                                         if (brandSpecific)
                                         {
-                                            var depedency = new ZALDETIA.CommonLibrary.Brands.PKBrandDependencies(iVersion);
+                                            var depedency = new ZALDETIA.AutoloaderLib.PKBrandDependencies(iVersion);
 
                                             // In the brand-specific case, an entry is added for
                                             // every requested version, even one with no purgeable
@@ -638,7 +638,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                             if (brandVersions.Where(dr => dr.Field<int>("BrandPKVersion").Equals(iVersion))
                                                 .Select(dr => new { CanPurge = dr.Field<bool>("CanPurge") }).All(obj => obj.CanPurge))
                                             {
-                                                returnVersions.Add(new ZALDETIA.CommonLibrary.Brands.PKBrandDependencies(iVersion));
+                                                returnVersions.Add(new ZALDETIA.AutoloaderLib.PKBrandDependencies(iVersion));
                                             }
                                         }
                                     }

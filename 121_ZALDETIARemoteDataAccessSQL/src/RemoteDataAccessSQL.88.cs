@@ -24,7 +24,6 @@ using ZALDETIA.StockUnitDataAccess;
 using System.ComponentModel.Design;
 using System.Net.Http.Headers;
 
-using BaseCampIntegrationLibrary;
 using System.Windows.Forms.VisualStyles;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -5,7 +5,6 @@ using System.Data.SqlClient;
 using System.Data.Common;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using Zaldetia.History;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

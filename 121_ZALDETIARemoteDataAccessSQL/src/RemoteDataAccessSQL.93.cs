@@ -13,8 +13,6 @@ using WeltaRia;
 using ZALDETIA.StockUnitDataAccess;
 using Microsoft.Win32;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using XMLHelper;
-using XMLHelper.Exceptions;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

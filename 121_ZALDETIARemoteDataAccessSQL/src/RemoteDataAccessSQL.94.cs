@@ -1,3 +1,4 @@
+using Encryption = WeltaRia.WebCommon.Encryption;
 using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;
@@ -11,8 +12,6 @@ using WeltaRia.WebCommon;
 using WeltaRia.WebCommon.Encryption;
 using System.Timers;
 using FENMERO.ParadigmSqlRetry.SqlServer;
-using BaseCamp.DataAccess.Schema;
-using BaseCamp.DataAccess.Services;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -518,7 +518,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		{
 			// The data store's out parameter replaces the caller's table rather than filling the
 			// one passed in.
-			m_oResourceSchedulingDataAccess.FillHistoricalServiceTable(QuoteID, out HistoricalInfo);
+			m_oResourceSchedulingDataAccess.FillHistoricalServiceTable(QuoteID, ref HistoricalInfo);
 		}
 		public override DataTable GetAllUsers(int resourceGroupID, bool allowExternalUsers, int licenseID)
 		{
@@ -712,7 +712,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		public override void GetScheduledQuoteTaskHistory(int quoteTaskID, ref DataTable historicalInfo)
 		{
 			// As with the historical service table, the caller's table reference is replaced.
-			m_oResourceSchedulingDataAccess.GetScheduledQuoteTaskHistory(quoteTaskID, out historicalInfo);
+			m_oResourceSchedulingDataAccess.GetScheduledQuoteTaskHistory(quoteTaskID, ref historicalInfo);
 		}
 		public override DataTable GetResourceSchedulingSearchResultInfoForQuote(Guid quoteID)
 		{

@@ -6,7 +6,6 @@ using System.Linq;
 using System.Text;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.WebCommon;
-using LogUtilityLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 
 namespace ZALDETIA.RemoteDataAccessSQL

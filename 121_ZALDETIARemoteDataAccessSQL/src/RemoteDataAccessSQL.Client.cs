@@ -6,7 +6,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
-using WebServicesCommon;
 using WeltaRia;
 using FENMERO.ParadigmSqlRetry;
 using FENMERO.ParadigmSqlRetry.SqlServer;

@@ -1,3 +1,4 @@
+using ZALDETIA.DealerIntegration.Framework;
 using System;
 using System.Collections.Generic;
 

@@ -1,11 +1,8 @@
-using ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.WebCommon;
 using ZALDETIA.IDataAccess;
-using LogUtility;
-using ParadigmSqlRetry;
 using ResourceSchedulingClassLibrary;
 using System;
 using System.Collections.Generic;

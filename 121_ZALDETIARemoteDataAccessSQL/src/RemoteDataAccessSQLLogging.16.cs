@@ -3,7 +3,6 @@ using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using System.Data.SqlClient;
-using LogUtility;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Data;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.IDataAccess;
-using LogUtility;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

@@ -3,7 +3,6 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Data;
 using System.Windows.Forms;
-using Calendar;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.WebCommon;
 using ZALDETIA.CommonLibrary.Brands;
@@ -11,10 +10,8 @@ using ZALDETIA.CommonLibrary.Inventory;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.User;
-using ApplicationConfiguration;
 using MindFusion.Scheduling.WinForms;
 using ResourceSchedulingClassLibrary;
-using UnitConfigurationDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

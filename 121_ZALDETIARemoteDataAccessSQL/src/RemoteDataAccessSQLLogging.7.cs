@@ -3,8 +3,6 @@ using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;
 
-using LogUtility;
-using Logging_ConsoleApp;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ResourceSchedulingClassLibrary;
@@ -14,7 +12,6 @@ using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.User;
 using WeltaRia.WebCommon;
-using RemoteDataAccess;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {

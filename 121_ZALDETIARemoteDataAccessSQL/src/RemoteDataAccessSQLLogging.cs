@@ -16,14 +16,9 @@ using System.Data.SqlClient;
 using System.IO.Compression;
 using System.Collections.Concurrent;
 using ResourceSchedulingClassLibrary;
-using Calendar;
-using Common;
 using HistoryAction = ZALDETIA.CommonLibrary.Quotation.HistoryAction;
 using System.Timers;
 using ResourceSchedulingDataAccess;
-using StockUnitDataAccess;
-using HistoryService;
-using BasecampIntegrationLibrary = BaseCampIntegrationLibrary.BasecampIntegrationLibrary;
 using System.Web;
 
 namespace ZALDETIA.RemoteDataAccessSQL

@@ -107,13 +107,13 @@ public partial class RemoteDataAccessSQL : global::ZALDETIA.IDataAccess.ARemoteD
                 using (SqlDataReader oReader = cmd.ExecuteReader())
                 {
                     //  The container that is to hold the associations
-                    WeltaRia.WebCommon.ReportAssociations oReportAssociations = new WeltaRia.WebCommon.ReportAssociations();
+                    ZALDETIA.CommonLibrary.ReportAssociations oReportAssociations = new ZALDETIA.CommonLibrary.ReportAssociations();
 
                     //  next we need to build the ReportAssociation objects while an assocaition exists in ClientsToReports
                     while (oReader.Read())
                     {
                         //  Make the container
-                        var oAssociation = new WeltaRia.WebCommon.ReportAssociation();
+                        var oAssociation = new ZALDETIA.CommonLibrary.ReportAssociation();
 
                         //  The report ID will be set always
                         oAssociation.ReportID = oReader.GetGuid(0);

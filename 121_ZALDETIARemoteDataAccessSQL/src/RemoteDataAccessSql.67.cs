@@ -106,6 +106,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         oRetry.ExecuteWithRetry(delegate (SqlConnection conn, SqlTransaction transaction)
                         {
                             SqlCommand cmd = new SqlCommand(XSQL.RemoveArchivedQuote(QuoteNumber), conn, transaction);
+                            cmd.Parameters.AddWithValue("@QuoteNumber", QuoteNumber);
                             cmd.ExecuteNonQuery();
                         });
                     }

@@ -11,7 +11,6 @@ using ZALDETIA.IDataAccess;
 using ZALDETIA.UserManagement;
 
 using WeltaRia;
-using WeltaRia.BusinessLogic;
 using ZALDETIA.StockUnitDataAccess;
 using System.Net.Configuration;
 

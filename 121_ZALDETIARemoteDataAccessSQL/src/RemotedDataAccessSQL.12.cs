@@ -14,7 +14,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using ResourceSchedulingClassLibrary;
-using WeltaRia.Common;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.UserManagement;
 using MindFusion.Scheduling.WinForms;
@@ -490,7 +489,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
          throw new Exception("The method or operation is not implemented.");
       }
 
-      public User.clsMachineList GetMachinesCorrespondingTo(Guid userID)
+      public ZALDETIA.AutoloaderLib.Shared.clsMachineList GetMachinesCorrespondingTo(Guid userID)
       {
          throw new Exception("The method or operation is not implemented.");
       }

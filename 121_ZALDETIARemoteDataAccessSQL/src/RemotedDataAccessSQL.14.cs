@@ -1,6 +1,7 @@
 namespace ZALDETIA.RemoteDataAccessSQL 
 {
     using ZALDETIA.CommonLibrary;
+    using ZALDETIA.CommonLibrary.Quotation;
     using ZALDETIA.IDataAccess;
     using WeltaRia.WebCommon;
     using ZALDETIA.UpdatePKBusinessLogic;
@@ -226,7 +227,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 returnValue = LoadTranslationDataP(Table, KeyColumns, TranslationColumns, CultureInfo);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return returnValue;
@@ -243,7 +244,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 returnValue = returnValue = SaveTranslationDataP(Table, data, KeyColumns, TranslationColumns, CultureInfo);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return returnValue;
@@ -259,7 +260,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 returnValue = IsTableNeedExportP(Table);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return returnValue;
@@ -275,7 +276,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 returnValue = GetDataTableFromSQLP(Table, KeyColumns, TranslationColumns, culture);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return returnValue;
@@ -292,7 +293,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 SaveRowToDatabaseP(Table, KeyColumns, TranslationColumns, row, culture);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
         }
@@ -308,7 +309,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 DeleteEmptyRowsP(Table, TranslationColumns);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
         }
@@ -335,7 +336,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 ret = this.m_oDataAccess.AddPricingProfile(pricingProfile.GetBinarySerialization());
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return ret;
@@ -357,7 +358,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 ret = this.m_oDataAccess.UpdatePricingProfile(pricingProfile.GetBinarySerialization());
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return ret;
@@ -381,7 +382,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 ret = this.m_oDataAccess.DeletePricingProfile(ProfileID);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return ret;
@@ -405,7 +406,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 ret = this.GetUserPricingProfilesP(userID, activeOnly);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return ret;
@@ -429,7 +430,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 ret = this.GetPricingProfileP(ProfileID);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return ret;
@@ -481,7 +482,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 reval = IsCalnovioEnvironmentP();
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return reval;
@@ -505,7 +506,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 reval = GetClientDiscountEffectiveDatesP(clientID, discountIDs);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return reval;
@@ -552,7 +553,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 reval = GetAllABTestsP();
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return reval;
@@ -572,7 +573,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 reval = GetSynchronizationTableLastModifiedP(tableType);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return reval;
@@ -590,7 +591,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 reval = GetQuoteHashCodeTypeVersionP(quoteID);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return reval;
@@ -607,7 +608,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             bool retVal = SaveSKUFilteringInformationP(quote, FilterOption1, FilterOption2, FilterOption3, FilterOption4);
             if (InvalidToken())
             {
-                throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                throw CommonFunctions.CreateInvalidTokenMessageException();
             }
             return retVal;
 
@@ -620,7 +621,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             ProductBuilderRecordList retVal = FindProductBuilderSKURecordsP(ClientID, CompanyID, SKUIdentifier, FilterOption1, FilterOption2, FilterOption3, FilterOption4, Description);
             if (InvalidToken())
             {
-                throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                throw CommonFunctions.CreateInvalidTokenMessageException();
             }
             return retVal;
 
@@ -648,7 +649,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 reval = GetDefaultTwoStepCompanyIDP(userId, forceDefault, clientId);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return reval;
@@ -664,7 +665,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 reval = GetUsersToTwoStepCompaniesP(userId, clientList);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return reval;
@@ -680,7 +681,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 reval = GetTwoStepCompaniesForUserP(userId, clientId);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return reval;
@@ -696,7 +697,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 reval = SaveUserTwoStepCompanyP(userId, twoStepCompanyId, setDefault);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return reval;
@@ -713,7 +714,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 reval = UserEmailAddressIsUniqueP(userId, userEmail);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return reval;
@@ -731,7 +732,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 reval = UserIntegrationIdIsUniqueP(userId, userIntegrationId);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return reval;
@@ -747,7 +748,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 reval = RemoveTwoStepCompanyForUserP(userId, twoStepCompanyId);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return reval;
@@ -764,7 +765,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 reval = RemoveTwoStepCompanyAssociationsForCompanyP(twoStepCompanyId);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return reval;
@@ -785,7 +786,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 UpdateHasLinesThatHaveNotBeenOrderedP(QuoteID);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
         }
@@ -802,7 +803,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 ClearOrderHoldForOrderP(QuoteID, UserID, UseOrderHoldQueue);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
         }
@@ -817,7 +818,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 ClearUpdatePKFlagP(QuoteID);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
         }
@@ -834,7 +835,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 TransitionUserQuoteLockToServerProcessingLockP(QuoteID);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
         }
@@ -854,7 +855,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 reval = GetClientLockExclusiveP(clientID, userID, out lockedByUserName, out lockedTime);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return reval;
@@ -873,7 +874,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 retVal = GetClientLockP(clientID, userID, out lockedByUserName, out lockedTime);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return retVal;
@@ -892,7 +893,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 retVal = ReleaseClientLockP(ClientID, UserID);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return retVal;
@@ -911,7 +912,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 retVal = CheckClientLockP(ClientID, UserID);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
             return retVal;
@@ -930,7 +931,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 UpdateGroupSecurityAndSecurityPermissionsP(group, newSettings, checkedSettings);
                 if (InvalidToken())
                 {
-                    throw ZALDETIA.IDataAccess.CommonFunctions.CreateInvalidTokenMessageException();
+                    throw CommonFunctions.CreateInvalidTokenMessageException();
                 }
             }
         }

@@ -10,7 +10,6 @@ using System.Runtime.Remoting;
 
 using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary;
-using CommonLibrary.Serial;
 using WeltaRia.WebCommon;
 using WeltaRia.WebCommon.Encryption;
 using ZALDETIA.UserManagement;
@@ -381,7 +380,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             // Add the client to the serialization to be sent across
             temp.Add(client);
             // The list is serialized through the client instance, so client must not be null.
-            byte[] bBuffer = client.GetSerialization(temp);
+            string bBuffer = client.GetSerialization(temp);
 
             // Get list of duplicates from the service
             DuplicateClientList list = new DuplicateClientList();

@@ -806,11 +806,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         private ZALDETIA.IDataAccess.LockReason GetProjectLockP(int projectID, System.Guid userID, bool stealLock, out ZALDETIA.IDataAccess.LockReason prevLock)
         {
-            // The previous lock starts at -1 and is passed by ref. If the service leaves it
-            // unchanged, prevLock comes back as LockReason cast from -1 rather than as any reason
-            // the service set.
+            // The service hands the previous lock back as an int; it is cast to LockReason.
             int tempPrevLock = -1;
-            int retVal = m_oDataAccess.GetProjectLock(projectID, userID, stealLock, ref tempPrevLock);
+            int retVal = m_oDataAccess.GetProjectLock(projectID, userID, stealLock, out tempPrevLock);
             // Both the previous and the current lock are plain integers from the service, cast
             // straight to LockReason without any range check.
             prevLock = (ZALDETIA.IDataAccess.LockReason)tempPrevLock;

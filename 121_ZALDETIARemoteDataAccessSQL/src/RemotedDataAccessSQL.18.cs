@@ -603,10 +603,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// </summary>
         private void ViewQuoteFlagP(Guid QuoteID, ref QuoteFlags Flag, ref string FlagMessage)
         {
-            // Starts at 0 so the cast has a defined input if the service leaves the value
-            // unchanged.
             int result = 0;
-            m_oDataAccess.ViewQuoteFlag(QuoteID, ref result, ref FlagMessage);
+            m_oDataAccess.ViewQuoteFlag(QuoteID, out result, out FlagMessage);
             Flag = (QuoteFlags)result;
         }
 

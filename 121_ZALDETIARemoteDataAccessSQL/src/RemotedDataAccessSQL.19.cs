@@ -376,7 +376,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			byte[] boLIM = null;
 			// A null loadingOptions is passed through as a null byte array rather than being
 			// serialized, leaving the remote side to apply its own loading defaults.
-			m_oDataAccess.LoadLineItemMaster(ref boLIM, (loadingOptions == null ? null : loadingOptions.GetBinarySerialization()), lineItemMasterId);
+			m_oDataAccess.LoadLineItemMaster(out boLIM, (loadingOptions == null ? null : loadingOptions.GetBinarySerialization()), lineItemMasterId);
 			if (boLIM != null && boLIM.Length > 0)
 			{
 				clsLineItemMaster li = null;

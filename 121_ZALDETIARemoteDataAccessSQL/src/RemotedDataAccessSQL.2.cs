@@ -4,7 +4,6 @@ using ZALDETIA.IDataAccess;
 using ZALDETIA.RemoteDataAccess;
 using ZALDETIA.StockUnitDataAccess;
 using ZALDETIA.UserManagement;
-using LogUtilityProxy;
 using System;
 using System.Collections.Generic;
 using System.Data;

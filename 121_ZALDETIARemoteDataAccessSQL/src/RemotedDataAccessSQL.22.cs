@@ -10,7 +10,6 @@ using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.UserManagement;
 using ZALDETIA.StockUnitDataAccess;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.UpdatePK;
 using ZALDETIA.CommonLibrary.Quotation;
 using System.Net.Http;
 using System.Collections.Concurrent;
@@ -88,12 +87,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         private bool FindQuoteForWarrantyInfoP(string poNumber, out Guid quoteID, out string originalWarrantyInfoOrderNumber)
         {
-            // The out values are set before the call because the service takes them by ref, and a
-            // ref argument has to be assigned first. If the service leaves them alone, callers see
-            // Guid.Empty and null.
             quoteID = Guid.Empty;
             originalWarrantyInfoOrderNumber = null;
-            return m_oDataAccess.FindQuoteForWarrantyInfo(poNumber, ref quoteID, ref originalWarrantyInfoOrderNumber);
+            return m_oDataAccess.FindQuoteForWarrantyInfo(poNumber, out quoteID, out originalWarrantyInfoOrderNumber);
         }
 
         private ClientOrderIntegrationData GetClientOrderIntegrationDataP(Guid clientID)

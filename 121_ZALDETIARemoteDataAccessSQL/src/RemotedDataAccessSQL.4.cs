@@ -11,8 +11,6 @@ using WeltaRia.WebCommon;
 using ZALDETIA.StockUnitDataAccess;
 using ZALDETIA.User;
 using ZALDETIA.UserManagement;
-using CommonLibrary.UnitConfiguration.Product.Core;
-using UnitConfigurationDataAccess;
 using ResourceSchedulingDataAccess;
 using ZALDETIA.CommonLibrary.Scheduling;
 #endregion

@@ -1151,7 +1151,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             return m_oRemoteDataAccessSQL.GetAllUsers();
         }
 
-        public override ZALDETIA.CommonLibrary.Brands.PKBrandDependenciesList GetPKDependencies(int ConfiguratorType, int PKVersion, List<int> BrandsToCheck)
+        public override ZALDETIA.AutoloaderLib.PKBrandDependenciesList GetPKDependencies(int ConfiguratorType, int PKVersion, List<int> BrandsToCheck)
         {
             return m_oRemoteDataAccessSQL.GetPKDependencies(ConfiguratorType, PKVersion, BrandsToCheck);
         }

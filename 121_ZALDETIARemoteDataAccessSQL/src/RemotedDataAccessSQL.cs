@@ -5,7 +5,6 @@ using System.Net;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.IDataAccess;
 using WeltaRia.WebCommon.Encryption;
-using PricingService;
 using ZALDETIA.User;
 using ZALDETIA.UserManagement;
 using ZALDETIA.CommonLibrary.DealerVendor;
@@ -17,9 +16,7 @@ using System.Runtime.Remoting;
 using System.Runtime.Remoting.Messaging;
 using System.Net.Http;
 using System.Runtime.Remoting.Channels.Tcp;
-using CalendarServer.DataAccess.RemoteDataAccessSQL;
 using FENMERO.UnitConfigurationDataAccess;
-using StockUnitDataAccess.RemoteDataAccessSQL;
 
 namespace ZALDETIA.RemoteDataAccessSQL
 {
@@ -107,7 +104,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 SetContext();
 
                 //Configure IRemotedUnitConfigurationDataAccess because it don't use the ActiveConnection object
-                RemotedUnitConfigurationDataAccess.SetStaticProps(this.m_iToken, this.m_btEncryptionKey);
+                FENMERO.UnitConfigurationDataAccess.RemotedUnitConfigurationDataAccess.SetStaticProps(this.m_iToken, this.m_btEncryptionKey);
 
 
             }

@@ -425,7 +425,7 @@ namespace ZALDETIA.UserManagement
 				
 
 				//save the password to the database
-				mgr.UpdatePassword(m_CurrentUser, passwordExpirationTime, ref m_Salt);
+				mgr.UpdatePassword(m_CurrentUser, passwordExpirationTime, out m_Salt);
 
 				//update the password only on the user object
 				m_User.Password = m_CurrentUser.Password;
@@ -454,7 +454,7 @@ namespace ZALDETIA.UserManagement
 
 		if ((!m_AllowNoPassword && txb_Password.Text.Trim().Length == 0))
 			{
-				throw new FormatException(ZALDETIA.UserManagement.UserManagementResources.Strings.PasswordRequiredError);
+				throw new FormatException(UserManagementResources.Strings.PasswordRequiredError);
 			}	
 		}
 

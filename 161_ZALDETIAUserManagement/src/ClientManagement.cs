@@ -183,7 +183,7 @@ namespace ZALDETIA.UserManagement
 		private void RefreshListViewClient(Guid ClientID)
 		{
 			this.m_gRefreshclientID = ClientID;
-			ZALDETIAThreadBox5 oBox = new ZALDETIAThreadBox5("Loading List...", "Loading");
+			ZALDETIAThreadBox2 oBox = new ZALDETIAThreadBox2("Loading List...", "Loading");
 			// The worker must be queued before ShowDialog, because ShowDialog blocks this thread
 			// until the worker terminates the box.
 			ThreadPool.QueueUserWorkItem(new WaitCallback(RefreshListViewClientThreaded), oBox);
@@ -200,9 +200,9 @@ namespace ZALDETIA.UserManagement
 		/// </summary>
 		private void RefreshListViewClientThreaded(object o)
 		{
-			ZALDETIAThreadBox5.NoParameterDelegate oInitThread = new ZALDETIAThreadBox5.NoParameterDelegate(((ZALDETIAThreadBox5)o).InitializeByDelegateOnly);
-			ZALDETIAThreadBox5.NoParameterDelegate oTerminateThread = new ZALDETIAThreadBox5.NoParameterDelegate(((ZALDETIAThreadBox5)o).TerminateByDelegateOnly);
-			RunDelegateOnThreadedUI((ZALDETIAThreadBox5)o, oInitThread, null);
+			ZALDETIAThreadBox2.NoParameterDelegate oInitThread = new ZALDETIAThreadBox2.NoParameterDelegate(((ZALDETIAThreadBox2)o).InitializeByDelegateOnly);
+			ZALDETIAThreadBox2.NoParameterDelegate oTerminateThread = new ZALDETIAThreadBox2.NoParameterDelegate(((ZALDETIAThreadBox2)o).TerminateByDelegateOnly);
+			RunDelegateOnThreadedUI((ZALDETIAThreadBox2)o, oInitThread, null);
 
 			NoParameterDelegate oBeginUpdateList = new NoParameterDelegate(BeginUpdateOfListView);
 			NoParameterDelegate oEndUpdateList = new NoParameterDelegate(EndUpdateOfListView);
@@ -258,7 +258,7 @@ namespace ZALDETIA.UserManagement
 				}
 			}
 
-			RunDelegateOnThreadedUI(((ZALDETIAThreadBox5)o), oTerminateThread, null);
+			RunDelegateOnThreadedUI(((ZALDETIAThreadBox2)o), oTerminateThread, null);
 		}
 
 		private void BeginUpdateOfListView()
@@ -515,7 +515,7 @@ namespace ZALDETIA.UserManagement
 		/// Invokes only while the box exists and has not been canceled. After a cancel, the
 		/// worker's later box calls, including terminate, do nothing.
 		/// </summary>
-		private void RunDelegateOnThreadedUI(ZALDETIAThreadBox5 threadedDialog, System.Delegate inputDelegate, object[] options)
+		private void RunDelegateOnThreadedUI(ZALDETIAThreadBox2 threadedDialog, System.Delegate inputDelegate, object[] options)
 		{
 			if (threadedDialog.UICreated && !threadedDialog.Canceled)
 			{

@@ -104,7 +104,7 @@ namespace ZALDETIA.UserManagement
       }
 
       // create the thread box to load the necessary data
-      ZALDETIAThreadBox5 oThreadBox = new ZALDETIAThreadBox5(UserManagementResources.Strings.Loading, UserManagementResources.Strings.GlobalSecuritySettings);
+      ZALDETIAThreadBox2 oThreadBox = new ZALDETIAThreadBox2(UserManagementResources.Strings.Loading, UserManagementResources.Strings.GlobalSecuritySettings);
       // The worker fills the grids and combo box while ShowDialog blocks the constructor. The code
       // below runs only after the thread box closes.
       ThreadPool.QueueUserWorkItem(LoadDataThreaded, oThreadBox);
@@ -133,10 +133,10 @@ namespace ZALDETIA.UserManagement
     #region Data Loading methods
     private void LoadDataThreaded(object o)
     {
-      IASIProgressCallback5 oThreadBox = o as IASIProgressCallback5;
-      ZALDETIAThreadBox5 oThreadBoxDelegate = (ZALDETIAThreadBox5)oThreadBox;
-      ZALDETIAThreadBox5.NoParameterDelegate dlgInit = oThreadBoxDelegate.InitializeByDelegateOnly;
-      ZALDETIAThreadBox5.NoParameterDelegate dlgShutdown = oThreadBoxDelegate.TerminateByDelegateOnly;
+      ZALDETIAThreadBox2 oThreadBox = o as ZALDETIAThreadBox2;
+      ZALDETIAThreadBox2 oThreadBoxDelegate = (ZALDETIAThreadBox2)oThreadBox;
+      ZALDETIAThreadBox2.NoParameterDelegate dlgInit = oThreadBoxDelegate.InitializeByDelegateOnly;
+      ZALDETIAThreadBox2.NoParameterDelegate dlgShutdown = oThreadBoxDelegate.TerminateByDelegateOnly;
       // Polls up to 20 times at 100 ms, so the worker waits about 2 seconds at most for the thread
       // box to create its UI. If the UI never appears, RunDelegateOnThreadedUI skips the init and
       // shutdown calls.
@@ -214,7 +214,7 @@ namespace ZALDETIA.UserManagement
     }
     #endregion
 
-    private void RunDelegateOnThreadedUI(ZALDETIAThreadBox5 threadedDialog, Delegate inputDelegate, Object[] options)
+    private void RunDelegateOnThreadedUI(ZALDETIAThreadBox2 threadedDialog, Delegate inputDelegate, Object[] options)
     {
       if (threadedDialog.UICreated && !threadedDialog.Canceled)
       {

@@ -7,7 +7,7 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.User;
-using ZALDETIA.UserManagement.UserManagementResources;
+using UserManagementResources;
 
 namespace ZALDETIA.UserManagement
 {

@@ -9,7 +9,7 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.WebCommon;
-using ZALDETIA.UserManagement.UserManagementResources;
+using UserManagementResources;
 
 namespace ZALDETIA.UserManagement
 {

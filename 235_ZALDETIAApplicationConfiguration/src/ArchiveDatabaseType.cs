@@ -11,6 +11,9 @@ namespace ZALDETIA.ApplicationConfiguration
 
 		TrackPoint = 2,
 
-		FENMERO = 3
+		FENMERO = 3,
+		ProductionDatabase = 4,
+		Warehouse = 5,
+		Tablet = 6,
 	}
 }

@@ -229,6 +229,9 @@ namespace ZALDETIA.ApplicationConfiguration
             }
         }
 
+        /// <summary>A new password keeps the days its old one had left (ChangePassword); off by default.</summary>
+        public bool UseProtoTypicalPasswordExpirationRules { get; private set; }
+
         public int QuoteServerSaveCountdown
         {
             get

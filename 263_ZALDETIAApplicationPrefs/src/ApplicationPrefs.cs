@@ -27,6 +27,34 @@ namespace ZALDETIA.ApplicationPrefs
         public bool ShowChildLineItems { get; set; }
         public int ImageToolTipSize { get; set; }
         public string ProjectsXML { get; set; }
+        public bool AutomatedPKManagementEnabled { get; set; }
+        public int DaysToKeepPK { get; set; }
+        public bool HideCustomerPricing { get; set; }
+
+        /// <summary>
+        /// The folder of this machine's copy of the preferences (ending in a separator), set by the application object.
+        /// </summary>
+        public static string PreferencesDirectory { get; set; } = string.Empty;
+
+        private const string LocalFileName = "ApplicationPreferences.xml";
+
+        /// <summary>Writes the preferences to this machine's copy in PreferencesDirectory.</summary>
+        public void Save()
+        {
+            File.WriteAllText(PreferencesDirectory + LocalFileName, GetSerialization());
+        }
+
+        /// <summary>When PreferencesDirectory is no longer previousDirectory, reads the copy kept there, if any.</summary>
+        public void ReloadPreferencesIfNeeded(string previousDirectory)
+        {
+            string path = PreferencesDirectory + LocalFileName;
+            if (previousDirectory != PreferencesDirectory && File.Exists(path))
+            {
+                XmlDocument document = new XmlDocument();
+                document.Load(path);
+                LoadSerialization(document.DocumentElement);
+            }
+        }
 
         public string GetSerialization()
         {
@@ -39,6 +67,9 @@ namespace ZALDETIA.ApplicationPrefs
             w.WriteElementString("ShowChildLineItems", ShowChildLineItems.ToString());
             w.WriteElementString("ImageToolTipSize", ImageToolTipSize.ToString(System.Globalization.CultureInfo.InvariantCulture));
             w.WriteElementString("ProjectsXML", ProjectsXML ?? string.Empty);
+            w.WriteElementString("AutomatedPKManagementEnabled", AutomatedPKManagementEnabled.ToString());
+            w.WriteElementString("DaysToKeepPK", DaysToKeepPK.ToString(System.Globalization.CultureInfo.InvariantCulture));
+            w.WriteElementString("HideCustomerPricing", HideCustomerPricing.ToString());
             w.WriteEndElement();
             w.Flush();
             w.Close();
@@ -58,6 +89,9 @@ namespace ZALDETIA.ApplicationPrefs
                     case "ShowChildLineItems": ShowChildLineItems = bool.Parse(n.InnerText); break;
                     case "ImageToolTipSize": ImageToolTipSize = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
                     case "ProjectsXML": ProjectsXML = n.InnerText; break;
+                    case "AutomatedPKManagementEnabled": AutomatedPKManagementEnabled = bool.Parse(n.InnerText); break;
+                    case "DaysToKeepPK": DaysToKeepPK = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
+                    case "HideCustomerPricing": HideCustomerPricing = bool.Parse(n.InnerText); break;
                 }
             }
         }

@@ -194,6 +194,16 @@ namespace Suite.Tests
             Assert.Equal(((int)RemotedDataAccessAuthStatus.InvalidToken).ToString(), reply["S"]);
         }
 
+        [Fact]
+        public void GetUsersRefusesAnIdListLongerThanTheProcedureTakesBeforeAnyDatabaseCall()
+        {
+            // 217 IDs with their commas are 8028 characters; no connection string is set, so any
+            // database call would fail differently.
+            string ids = string.Join(",", Enumerable.Range(0, 217).Select(i => Guid.NewGuid().ToString()));
+            ArgumentException error = Assert.Throws<ArgumentException>(() => new RemoteDataAccessSQL().GetUsers(false, ids));
+            Assert.Equal("UserIDs", error.ParamName);
+        }
+
         private class TransportProvider : IClientChannelSinkProvider
         {
             private readonly IClientChannelSink m_oSink;

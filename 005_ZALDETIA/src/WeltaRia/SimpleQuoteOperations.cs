@@ -29,7 +29,7 @@ namespace WeltaRia{
         private ZALDETIA.ApplicationObject.clsApplicationObject m_oAppObject;
 		private QuoteManager.LoadQuoteStatus gclq;
 		private clsQuotation gcoQuote;
-        private IDataAccess.LineLoadingOptions gcoLoadingOptions;
+        private LineLoadingOptions gcoLoadingOptions;
 		private bool gcFileNotFound;
 		private Exception m_oBackgroundException;
 
@@ -117,7 +117,7 @@ namespace WeltaRia{
                     // error just shows the error message.
                     if (!isSecondAttempt && FileNotFound && m_oAppObject.RemoteDataAccess.HaveServerConnection(m_oAppObject.AppConfig.SecureService)) {
 						// The quote was not found.  Try to download it from the server.
-						Guid lockID = LocalDataAccess.clsDataAccess.ObtainProcessingLockID(m_oAppObject.LocalDataAccess, null);
+						Guid lockID = ZALDETIA.LocalDataAccess.clsDataAccess.ObtainProcessingLockID(m_oAppObject.LocalDataAccess, null);
 						try {
 							if (loadingOptions.CheckLocking) {
 								// Clears this user's own local lock before the download writes the
@@ -125,7 +125,7 @@ namespace WeltaRia{
 								m_oAppObject.LocalDataAccess.UnlockQuote(quoteID, m_oAppObject.LocalDataAccess.UserID);
 							}
 							var qdbl = new QuoteDownloadBusinessLogic(m_oAppObject.AppConfig, m_oAppObject.User, m_oAppObject.LocalDataAccess, lockID);
-							if (qdbl.DownloadQuote(quoteID, out foundAndSavedQuote, true, false, false, false, true)) {
+							if (qdbl.DownloadQuote(quoteID, out foundAndSavedQuote, true, false, false, false, true, false)) {
 								// We've found and saved the quote - Load it again.
 								lquote = LoadQuoteP(quoteID, loadingOptions, useThread, true);
                             } else {
@@ -136,7 +136,7 @@ namespace WeltaRia{
 								}
 							}
 						} finally {
-							LocalDataAccess.clsDataAccess.RemoveProcessingLockID(lockID, m_oAppObject.LocalDataAccess, null);
+							ZALDETIA.LocalDataAccess.clsDataAccess.RemoveProcessingLockID(lockID, m_oAppObject.LocalDataAccess, null);
 						}
                     } else {
 						if (m_bDisablePopUps) {
@@ -295,7 +295,7 @@ namespace WeltaRia{
             if (!cQM.IsRunningLocally){
 				bool syncQuoteLastModified = m_oAppObject.AppConfig.SyncQuoteLastModified;
                 bool QuoteWasChangedWhileBeingEdited = false;
-				m_oAppObject.RemoteDataAccessSQL.AddSmartQuote(quote, null, ref QuoteHistoryID, out QuoteWasChangedWhileBeingEdited, out quoteLastModified, out quoteLastModifiedFromServer);
+				m_oAppObject.RemoteDataAccessSQL.AddSmartQuote(quote, null, out QuoteHistoryID, out QuoteWasChangedWhileBeingEdited, out quoteLastModified, out quoteLastModifiedFromServer);
 				if(quoteLastModified != DateTime.MinValue){
 					qlm = quoteLastModified;
 				}

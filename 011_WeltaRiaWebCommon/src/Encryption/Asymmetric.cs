@@ -16,6 +16,9 @@ namespace WeltaRia.WebCommon.Encryption
             public string Xml;
 
             public string ToXml() { return Xml; }
+
+            /// <summary>Takes the key from its XML (the counterpart of ToXml).</summary>
+            public void LoadFromXml(string xml) { Xml = xml; }
         }
 
         /// <summary>The whole key pair, as the framework's key XML.</summary>

@@ -32,6 +32,15 @@ namespace WeltaRia.WebCommon.Encryption
         /// <summary>
         /// A user's password hash: SHA-256 of the salt followed by the password's UTF-8 bytes.
         /// </summary>
+        /// <summary>A new user's random salt for HashCenterPointUserPassword.</summary>
+        public static byte[] CreateCenterPointUserPasswordSalt()
+        {
+            byte[] salt = new byte[16];
+            using (RandomNumberGenerator rng = RandomNumberGenerator.Create())
+                rng.GetBytes(salt);
+            return salt;
+        }
+
         public static Data HashCenterPointUserPassword(byte[] salt, string password)
         {
             return new Data(HashCenterPointUserPasswordToBytes(salt, password));

@@ -10,6 +10,8 @@ namespace ZALDETIA.CommonLibrary
         public int BrandID { get; set; }
         public string BackendName { get; set; }
         public string GroupName { get; set; }
-        public List<clsPrefHeader> Headers { get; } = new List<clsPrefHeader>();
+        /// <summary>The security permission a user needs to see the group; empty for every user.</summary>
+        public string Security { get; set; }
+        public clsPrefHeaderList Headers { get; } = new clsPrefHeaderList();
     }
 }

@@ -22,7 +22,8 @@ namespace ZALDETIA.CommonLibrary.ABTesting
         /// </summary>
         Control = 0,
         Treatment = 1,
-        None = 2
+        None = 2,
+        Active = Treatment, Inactive = None
 
     }
 
@@ -37,7 +38,8 @@ namespace ZALDETIA.CommonLibrary.ABTesting
         Assigned=0,
         Copy=1,
         Alternate=2,
-        Administrative=3
+        Administrative=3,
+        None = 4
 
     }
 }

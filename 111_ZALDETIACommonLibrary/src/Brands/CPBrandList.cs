@@ -26,5 +26,19 @@ namespace ZALDETIA.CommonLibrary.Brands
                 Add(brand);
             }
         }
+
+        /// <summary>
+        /// The CPBrands node as bytes (UTF-8 XML).
+        /// </summary>
+        public void LoadBinarySerialization(byte[] data)
+        {
+            Clear();
+            string xml = WeltaRia.WebCommon.XmlPropertySerialization.FromBinary(data);
+            if (xml == null)
+                return;
+            XmlDocument document = new XmlDocument();
+            document.LoadXml(xml);
+            LoadSerialization(document.DocumentElement);
+        }
     }
 }

@@ -30,7 +30,11 @@ namespace ZALDETIA.CommonLibrary.Brands
         UserAccess = 9,
         NoFilter = None,
         ClientOnly = Client,
-        UserOnly = User
+        UserOnly = User,
+        All = 10,
+        ClientSetup = 11,
+        UserSetup = 12,
+        Both = UserAndClient,
     }
 
     /// <summary>

@@ -489,5 +489,7 @@ namespace ZALDETIA.CommonLibrary.DealerVendor
             return imgFormat;
         }
         #endregion
+        /// <summary>The user the vendor logs in as, when the vendor has its own login.</summary>
+        public System.Guid? User_ID { get; set; }
     }
 }

@@ -389,6 +389,10 @@ namespace ZALDETIA.CommonLibrary.Inventory
             return m_sName;
         }
 
+        public string VendorNumber { get; set; }
+        public string ListDisplay { get; set; }
+        /// <summary>The vendor key where the Vendor table keys vendors by GUID (GetAllVendorsLimitedInfo); ID stays the integer key.</summary>
+        public System.Guid VendorID { get; set; }
     }
 
     /// <summary>

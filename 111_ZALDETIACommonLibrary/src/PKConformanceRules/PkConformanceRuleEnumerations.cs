@@ -21,6 +21,8 @@ namespace ZALDETIA.CommonLibrary.PKConformanceRules
         PKDatabase,
         UnitTest,
         PKTest,
+        PKTests = PKTest,
+        UnitTests = UnitTest,
     }
 
     /// <summary>

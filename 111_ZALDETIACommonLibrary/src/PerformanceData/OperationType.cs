@@ -104,6 +104,7 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 
                 AssessmentQuestionMultipleSelectChangeCount = 10038, // number of changes to assessment question of type multiple select
                 VisualizationDrawingButtonSelected = 10039, // visualization drawing button selected in product selection
+                PKCacheWindowsHit = PKCacheWindowHit, PKCacheWindowsMiss = PKCacheWindowMiss, PKCacheGrillesHit = PKCacheGrilleAppHit, PKCacheGrillesMiss = PKCacheGrilleAppMiss
                 /* DataSchema End */
 	}
 }

@@ -63,5 +63,6 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 		AssessmentQuestionChange, /// <summary>Times questions in the role-based assessment change</summary>
 		BuildMoreLinesCreated, // Number of times import code is called
 		BOMCalculation_Single,
+		QuoteOpen, PPSLookup, Launch = ParadigmPlusOpen, QuoteSave = QuoteSaveProcessing
 	}
 }

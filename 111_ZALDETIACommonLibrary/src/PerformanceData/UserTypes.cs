@@ -7,6 +7,7 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 	{
 		Internal,
 		External,
-		Disconnected
+		Disconnected,
+		Manufacturer = Internal, Client = External, Dealer = Disconnected
 	}
 }

@@ -30,6 +30,36 @@ namespace ZALDETIA.CommonLibrary.ABTesting
             return this.Any(c => c.Code == code);
         }
 
+        /// <summary>True when a code is recorded in the Active group: only one test may be active at a time.</summary>
+        public bool HasActiveCode
+        {
+            get { return this.Any(c => c.Group == ABTestGroup.Active); }
+        }
+
+        /// <summary>The group recorded for the test code; null when it has not been evaluated.</summary>
+        public ABTestGroup? GetTestCodeGroup(string testCode)
+        {
+            ABTestCode found = this.FirstOrDefault(c => c.Code == testCode);
+            return found == null ? (ABTestGroup?)null : found.Group;
+        }
+
+        /// <summary>Whether the action is active by the codes recorded for it: Active when one of them is, else the
+        /// group of the first; null when no code of the action has been evaluated.</summary>
+        public ABTestGroup? GetTestCodeGroupForActionCode(string actionCode)
+        {
+            List<ABTestCode> codes = this.Where(c => c.ActionCode == actionCode).ToList();
+            if (codes.Count == 0)
+                return null;
+            return codes.Any(c => c.Group == ABTestGroup.Active) ? ABTestGroup.Active : codes[0].Group;
+        }
+
+        /// <summary>Adds the other collection's codes; a code already here is replaced.</summary>
+        public void Merge(ABTestCodeCollection other)
+        {
+            foreach (ABTestCode code in other)
+                AddTestCode(code);
+        }
+
         /// <summary>
         /// A code already in the collection is replaced.
         /// </summary>

@@ -8,6 +8,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		False,
 		True,
 		NotCanceled = False,
-		CancelTrue = True
+		CancelTrue = True,
+		Canceled = True,
+		IsActive = False,
+		Yes = True,
+		Uncancel = False,
 	}
 }

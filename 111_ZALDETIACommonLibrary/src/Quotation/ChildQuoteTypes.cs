@@ -14,6 +14,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		TemplateOption,
 		Archived,   // Deprecated value; no quote should have this option
 		Print,
-		Revision
+		Revision,
+		Option = TemplateOption,
 	}
 }

@@ -61,6 +61,24 @@ namespace ZALDETIA.CommonLibrary
         VirtualPergola = 52,
         Windows = WindowAndDoor,
         Unknown = ErrorCode,
-        NotSet = ErrorCode
+        NotSet = ErrorCode,
+        CPQ = 53,
+        Cellar = 54,
+        NewDrawing = 55,
+        PKConfigurator = 56,
+        Pricing = 57,
+        MainPK = WindowAndDoor,
+        Primary = WindowAndDoor,
+        Unit = WindowAndDoor,
+        ClothConfigurator = 58, CommercialSeriesConfigurator = 59, ExtraItem = 60,
+        UserMade = 61,
+        CustomFree = 62,
+        CentralizedProduct = 63,
+        ProductFilter = 64,
+        AssessmentTakeoffConfigurator = 65,
+        APT4QuoteLine = 66,
+        Default = WindowAndDoor,
+        PaardPlus = WindowAndDoor,
+        Contractor = ManualLineForContractor
     }
 }

@@ -7,6 +7,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
     public enum CustomerPricingOptions
     {
         Standard = 0,
-        IgnoreProfiles = 1
+        IgnoreProfiles = 1,
+        MarkupPctSetByConfigurator = 2, Default = Standard
     }
 }

@@ -3,6 +3,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 {
     public enum DelayedReleaseStatus
     {
-        ImmediateRelease = 0
+        ImmediateRelease = 0,
+        NotDelayedReleaseItem = ImmediateRelease,
     }
 }

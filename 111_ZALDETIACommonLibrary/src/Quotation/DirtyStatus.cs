@@ -7,6 +7,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	{
 		None,
 		Light,
-		Heavy
+		Heavy,
+		Dirty = Heavy
 	}
 }

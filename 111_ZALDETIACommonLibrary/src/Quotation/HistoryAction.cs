@@ -68,6 +68,14 @@ namespace ZALDETIA.CommonLibrary.Quotation
         Modify = Edit,
         Resequence = ReNumber,
         CopyLine = Copy,
-        CancelLines = Canceled
+        CancelLines = Canceled,
+        ForcedToOrderFromSpecifiedVendor = 117,
+        QuickHistory = 118,
+        QuoteRevisionAdded = 119,
+        ScreenLineReadyForRelease = 120,
+        UpdateLock = 121,
+        VerificationComplete = 122,
+        VerificationUpdateBom = 123,
+        zaldetiaOrderPad_WorkFlow_Cancelled = 124,
 	}
 }

@@ -20,6 +20,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		NewDateFormat,		// string DateTime value in the UTC Standard (yyyy-MM-dd HH:mm:ss.fffZ)
 		Date,
 		Ignore,
-		Standard = None
+		Standard = None,
+		ValueSetWithNewItem = 10,
 	}
 }

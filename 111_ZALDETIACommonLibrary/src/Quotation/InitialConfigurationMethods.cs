@@ -3,5 +3,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 {
     public enum InitialConfigurationMethods
     {
+        Unknown = 0,
     }
 }

@@ -10,6 +10,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		IsInstallaLine,
 		InstallableAlternate,
 		NotSet,
-		Subcontract
+		Subcontract,
+		Service
 	}
 }

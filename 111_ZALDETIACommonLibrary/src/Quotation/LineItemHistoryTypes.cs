@@ -6,6 +6,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         LineItemMaster,
         LI = LineItem,
         LI_MASTER = LineItemMaster,
-        Standard = LineItem
+        Standard = LineItem,
+        QuickChange = 2,
 	}
 }

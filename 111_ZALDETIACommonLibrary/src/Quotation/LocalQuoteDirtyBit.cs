@@ -16,6 +16,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         Clean = None,
         Dirty = UploadToServer,
         DIRTY_EDIT_REMOTE = UploadToCache,
-		SaveOnLocalServer = QuoteHeader + 1
+		SaveOnLocalServer = QuoteHeader + 1,
+		ForceDirtyBit = SaveOnLocalServer + 1, ContentDirty = UploadToServer
 	} 
 }

@@ -14,6 +14,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		MarkupTypePercentage = Markup,
 		OneStep = 3,
 		PriceAfterMarkup = 4,
-		None = Neither
+		None = Neither,
+		MarkupPercent = 5,
+		CPC = 6,
+		NotSet = 7, NotApplicable = Neither
 	}
 }

@@ -11,6 +11,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         SiteMeasurement,
         CreditLimitHold,
         AckPacketHold,
-        Verification
+        Verification,
+        ExclusiveOrderHold = 7,
 	}
 }

@@ -295,6 +295,15 @@ namespace ZALDETIA.CommonLibrary.Quotation
         private const short m_iBinarySerializeVersion = 1;
 
         #endregion
+        public Guid ConfiguratorID { get; set; }
+        public string Question1 { get; set; }
+        public string Question2 { get; set; }
+        public string Question3 { get; set; }
+        public string Question4 { get; set; }
+        public string Question5 { get; set; }
+        public string Question6 { get; set; }
+        public string Question7 { get; set; }
+        public string Question8 { get; set; }
     }
 
     #endregion

@@ -27,6 +27,13 @@ namespace ZALDETIA.CommonLibrary.Quotation
         ClientIntegrationID,
         Client = ClientName,
         Contact = ContactName,
-        Date = CreationDate
+        Date = CreationDate,
+        ClientID = 13,
+        CloseDate = 14,
+        Company = 15,
+        IntegrationCode = 16,
+        LastRemoteUpdate = 17,
+        QuoteOrderedDate = 18,
+        PO = PONumber,
 	}
 }

@@ -10,6 +10,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Integration,
 		Pricing,
         PKError,
-		NotLoaded
+		NotLoaded,
+		NoError = None,
+		Success = None,
 	}
 }

@@ -4,6 +4,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	{
 		Normal,
 		OutBox,
-		InBox
+		InBox,
+		Server = 3,
 	}
 }

@@ -54,6 +54,20 @@ namespace ZALDETIA.CommonLibrary.Quotation
         FULLY_DELETED = Deleted,
         NotProcessed = InProcessing + 1,
 		OrderReview,
-		UnCertifyPending
+		UnCertifyPending,
+        Archived = 46,
+        NewQuote = 47,
+        PotentialQuote = 48,
+        Released = 49,
+        ScreenReleaseInProcess = 50,
+        Sold = 51,
+        TemplateOrOption = 52,
+        NotSet = None,
+        WaitForResponse = 53, Order_sold = Ordered,
+        Active = 54,
+        ReturnEntered = 55,
+        Verification = PendingVerification,
+        OrderManufacturer = Ordered,
+        Order = Ordered
 	}
 }

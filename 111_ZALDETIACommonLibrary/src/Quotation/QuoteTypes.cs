@@ -7,6 +7,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
     {
         Normal,
         TwoStep,
-        Unknown
+        Unknown,
+        OneStep, Advanced
     }
 }

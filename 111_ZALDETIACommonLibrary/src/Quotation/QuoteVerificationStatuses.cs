@@ -5,6 +5,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		None,
 		Pending,
 		InProgress,
-		Complete
+		Complete,
+		Verified = Complete,
 	}
 }

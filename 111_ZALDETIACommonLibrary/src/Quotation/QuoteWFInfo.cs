@@ -88,5 +88,38 @@ namespace ZALDETIA.CommonLibrary
             if (!CalledFromParent)
                 reader.Close();
         }
+
+        /// <summary>
+        /// Quotes.WorkflowStatus: NONE once the quote has no workflow.
+        /// </summary>
+        public enum QUOTEWORKFLOWSTATUS
+        {
+            NONE = 0
+        }
+
+        // What 121's server data access reads into a quote's workflow and writes back (QuoteWFInfos with its quote and client).
+        public Guid QuoteID { get; set; }
+        public string QuoteNumber { get; set; }
+        public Guid Client { get; set; }
+        public string ClientName { get; set; }
+        public UserContexts UserContext { get; set; }
+        public int Segment { get; set; }
+        public int OrderType { get; set; }
+        public int CurrentStepID { get; set; }
+        public DateTime LastUpdated { get; set; }
+        public DateTime StartDate { get; set; }
+        public int TotalDays { get; set; }
+        public int OverdueTaskCount { get; set; }
+        public DateTime NextDueDate { get; set; }
+        public Guid OriginalUser { get; set; }
+        public bool WorkflowCompleted { get; set; }
+        public bool SaveRequired { get; set; }
+        public NotificationList Notifications { get; set; } = new NotificationList();
+        public WorkflowStepList Steps { get; set; } = new WorkflowStepList();
+        public System.Collections.Generic.List<int> GroupIDs { get; } = new System.Collections.Generic.List<int>();
+        /// <summary>Tasks taken out of the workflow, deleted from QuoteWFTasks at the next save.</summary>
+        public QuoteTaskList TasksToDelete { get; } = new QuoteTaskList();
+        /// <summary>History written with the next save, then cleared.</summary>
+        public Quotation.HistoryEntryList HistoryEntries { get; } = new Quotation.HistoryEntryList();
     }
 }

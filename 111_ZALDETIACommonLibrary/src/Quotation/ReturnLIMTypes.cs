@@ -7,6 +7,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
     {
         None = 0,
         Return,
-        Parent
+        Parent,
+        CanceledLineDeleted = 3,
+        Normal = None,
+        Unread = 4,
     }
 }

@@ -6,7 +6,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	{
 		NotSpecified,
 		LockUp,
-		Warranty
+		Warranty,
+		None = NotSpecified,
 	}
 
     /// <summary>

@@ -16,6 +16,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Routing,
 		ExtraData,
 		Finished,
-		Error
+		Error,
+		Complete = Finished,
 	}
 }

@@ -5,6 +5,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		None,
 		Open,
 		WIP,
-		Return
+		Return,
+		Inactive = 4,
 	}
 }

@@ -174,7 +174,9 @@ namespace ZALDETIA.CommonLibrary.Scheduling
         Canceled,
         Unknown,
         Adjusted,
-        Backordered
+        Backordered,
+        None = NotScheduled,
+        Completed = Manufactured,
     }
     public enum SchedulerChangeStartDateOption
     {

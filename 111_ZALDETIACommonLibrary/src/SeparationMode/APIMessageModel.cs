@@ -48,7 +48,34 @@ namespace ZALDETIA.CommonLibrary.SeparationMode
         SecurityPermissionName = 39,
         ShippingCalendar = 40,
         ShippingCalendarRow = 41,
-        ShippingCalendarAssociation = 42
+        ShippingCalendarAssociation = 42,
+        ApplicationSecurityLevel = 43,
+        ClientShippingDiscounts = 44,
+        ClientToPayTerm = 45,
+        Discounts2Client = 46,
+        GroupToApplication = 47,
+        ShipAddress = 48,
+        UserToApplication = 49,
+        QuoteId = QuoteID,
+        Client = ClientID,
+        ClientContact = ClientContactID,
+        BusinessSegment = BusinessSegmentID,
+        CreditMemo = CreditMemoID,
+        CreditMemoTypeApi = CreditMemoTypeID,
+        CustomSetupChargeUpdate = CustomSetupChargeID,
+        Group = GroupID,
+        OrderType = OrderTypeID,
+        PayTerm = PayTermID,
+        PayTerms = PayTermID,
+        SalesRep = SalesRepID,
+        SalesTerritory = SalesTerritoryID,
+        ShippingBranch = ShippingBranchID,
+        ShippingMethod = ShippingMethodID,
+        ShippingZone = ShippingZoneID,
+        User = UserID,
+        promotion = PromotionID,
+        SecurityPermission = SecurityPermissionName,
+        Discount2Client = Discounts2Client,
     }
 
     public enum APIMessageAPITargetPathType
@@ -69,6 +96,7 @@ namespace ZALDETIA.CommonLibrary.SeparationMode
     {
         Combined = 0,
         OnPrem = 1,
-        OffPrem = 2
+        OffPrem = 2,
+        Separated = 3,
     }
 }

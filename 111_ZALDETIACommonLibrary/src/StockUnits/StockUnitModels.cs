@@ -19,7 +19,9 @@ namespace ZALDETIA.CommonLibrary.StockUnits
         LocationBasedNoParams,
         LocationBasedWithParams,
         HashWithoutSubUnitsAndRecommendationDetails,
-        ByProducts
+        ByProducts,
+        ApplyPriceToCost = 12,
+        ApplyPriceToSellingPrice = 13,
     }
 
     public enum StockUnitPriceModActions

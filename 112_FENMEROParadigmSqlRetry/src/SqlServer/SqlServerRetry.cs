@@ -526,6 +526,15 @@ namespace FENMERO.ParadigmSqlRetry.SqlServer
         }
 
         /// <summary>
+        /// Executes an asynchronous process that returns nothing, with sql connection and transaction management and retry.
+        /// </summary>
+        /// <param name="process">Your asynchronous process to execute with retry.</param>
+        public async Task ExecuteWithRetryAsync(Func<SqlConnection, SqlTransaction, Task> process)
+        {
+            await ExecuteWithRetryAsync<bool>(async (conn, trans) => { await process(conn, trans); return true; });
+        }
+
+        /// <summary>
         /// Executes an asynchronous process with sql connection and transaction management and retry.
         /// </summary>
         /// <typeparam name="TResult">Your process return result.</typeparam>

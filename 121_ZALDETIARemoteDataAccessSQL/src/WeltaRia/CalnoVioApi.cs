@@ -4,7 +4,6 @@ using System.Net.Http;
 using System.Net.Http.Headers;
 using System.Text;
 using Newtonsoft.Json;
-using User = ZALDETIA.User;
 
 namespace WeltaRia
 {

@@ -57,8 +57,8 @@ namespace WeltaRia
 
 			//Loading the splash screen
 			string sSplashScreenFile = typeof(clsApplicationConfiguration).Assembly.Location;
-			// Keeps the assembly's directory by dropping the file name after the last backslash.
-			sSplashScreenFile = sSplashScreenFile.Substring(0, sSplashScreenFile.LastIndexOf("\\"));
+			// Keeps the assembly's directory by dropping the file name after the last separator (a backslash on Windows).
+			sSplashScreenFile = sSplashScreenFile.Substring(0, sSplashScreenFile.LastIndexOf(Path.DirectorySeparatorChar));
 			// The image is loaded only if the translated file exists. Otherwise the picture box
 			// keeps what InitializeComponent gave it.
 			if (defaultImage)

@@ -46,6 +46,11 @@ namespace ZALDETIA.ApplicationObject
 		XPNotSentToBackendSystem,
 		XPExtendedWarranty,
 		XPIsRemake,
-		Assessment
+		Assessment,
+		// Names the master table images use: no image of its own (GetLineItemImage gives null), then the others' names.
+		PayToAddTreeViewItem,
+		ServicePart = XPServiceOrder,
+		ViewImage = XPViewImage,
+		ViewIcons = XPViewIcons
 	}
 }

@@ -130,8 +130,8 @@ namespace ZALDETIA.ApplicationObject
 
             //call the dataaccess for preferences and global changes xml
             if (m_oRemoteDataAccess.FillPreferencesGlobalChangesClass(ref oPrefGlobalList, m_oSyncUser.UserID,
-                                                        m_oSyncUser.Password, ref piecesToTranslatePreferences,
-                                                        ref piecesToTranslateGlobalChanges, ref prefsLastUpdated, ref
+                                                        m_oSyncUser.Password, out piecesToTranslatePreferences,
+                                                        out piecesToTranslateGlobalChanges, out prefsLastUpdated, out
                                                         globalChangesLastUpdated) == APIC.AOK)
             {
                 if (oPrefGlobalList != null && oPrefGlobalList.Count > 0)
@@ -230,7 +230,7 @@ namespace ZALDETIA.ApplicationObject
             ReportAssociations reportAssociationCollection = new ReportAssociations();
 
             // No category check; the association setting is always downloaded and written.
-            if (m_oRemoteDataAccess.DoGetClientsToReportsAssociationSetting(ref reportAssociationCollection) == APIC.AOK)
+            if (m_oRemoteDataAccess.DoGetClientsToReportsAssociationSetting(out reportAssociationCollection) == APIC.AOK)
             {
                 if (reportAssociationCollection != null && reportAssociationCollection.Count > 0)
                 {
@@ -258,7 +258,7 @@ namespace ZALDETIA.ApplicationObject
             bool bErrorCondition = false;
 
             //Determine local login synchronization categories to synchronize
-            if (m_oRemoteDataAccess.GetLoginSynchronizationCategories(!m_oSyncUser.Manufacturer, !skipClientSync, isOnlyClientSync, vendor, ref loginSynchronizationCategories) != APIC.AOK)
+            if (m_oRemoteDataAccess.GetLoginSynchronizationCategories(!m_oSyncUser.Manufacturer, !skipClientSync, isOnlyClientSync, vendor, out loginSynchronizationCategories) != APIC.AOK)
             {
                 bErrorCondition = true;
                 errorMessage = "Failed to download login synchronization categories from the server";
@@ -1146,7 +1146,7 @@ namespace ZALDETIA.ApplicationObject
             RemoteDataAccessGetMiscDataParam miscDataContainer = new RemoteDataAccessGetMiscDataParam();
 
             //get the delta for missed updates to Brands, EnvironmentInfo and system margin settings
-            if (m_oRemoteDataAccess.GetMiscData(ref miscDataContainer) == APIC.AOK)
+            if (m_oRemoteDataAccess.GetMiscData(out miscDataContainer) == APIC.AOK)
             {
                 // Only the brand count decides whether the progress line is logged. Environment
                 // and margin data are saved regardless.
@@ -1200,13 +1200,13 @@ namespace ZALDETIA.ApplicationObject
             {
                 LogSyncMessage("Loading DealerCustomerPaymentTerms to sync");
                 //Local client level payment terms
-                if (m_oRemoteDataAccess.FillDealerCustomerPaymentTerms(ref dealerCustomerPaymentTermCollection) != APIC.AOK)
+                if (m_oRemoteDataAccess.FillDealerCustomerPaymentTerms(out dealerCustomerPaymentTermCollection) != APIC.AOK)
                 {
                     errorMessage = "Failed to get dealer customer payment terms from the remote database";
                     bReturn = false;
                 }
                 //Local client payment term relationships
-                else if (m_oRemoteDataAccess.FillDealerCustomerPaymentTermsList(ref dealerCustomerPaymentTermRelationshipCollection) != APIC.AOK)
+                else if (m_oRemoteDataAccess.FillDealerCustomerPaymentTermsList(out dealerCustomerPaymentTermRelationshipCollection) != APIC.AOK)
                 {
                     errorMessage = "Failed to get client/payment term relationship from the remote database";
                     bReturn = false;
@@ -1664,7 +1664,7 @@ namespace ZALDETIA.ApplicationObject
             if ((loginSynchronizationCategories & LoginSynchronizationCategories.PricingProfiles) == LoginSynchronizationCategories.PricingProfiles)
             {
                 LogSyncMessage("Loading PricingProfiles to sync");
-                enmReturnCode = m_oRemoteDataAccess.GetAllPricingProfiles(m_oSyncUser.UserID, ref oPricingProfilesList);
+                enmReturnCode = m_oRemoteDataAccess.GetAllPricingProfiles(m_oSyncUser.UserID, out oPricingProfilesList);
             }
             else
             {
@@ -3165,7 +3165,7 @@ namespace ZALDETIA.ApplicationObject
             SalesTerritoryList salesTerCollection = new SalesTerritoryList();
             LogSyncMessage("Loading SalesTerritory to sync");
             // There is no category check: sales territories are requested on every call.
-            if (m_oRemoteDataAccess.GetSalesTerritoriesForUser(Guid.Empty, true, ref salesTerCollection) == APIC.AOK)
+            if (m_oRemoteDataAccess.GetSalesTerritoriesForUser(Guid.Empty, true, out salesTerCollection) == APIC.AOK)
             {
                 if (salesTerCollection != null && salesTerCollection.Count > 0)
                 {
@@ -3245,7 +3245,7 @@ namespace ZALDETIA.ApplicationObject
             if ((loginSynchronizationCategories & LoginSynchronizationCategories.ClientDisclaimers) == LoginSynchronizationCategories.ClientDisclaimers)
             {
                 LogSyncMessage("Loading ClientDisclaimersForUser to sync");
-                enmReturnCode = m_oRemoteDataAccess.GetClientDisclaimersForUser(ref clientDisclaimerCollection, m_oSyncUser.UserID, Guid.Empty);
+                enmReturnCode = m_oRemoteDataAccess.GetClientDisclaimersForUser(out clientDisclaimerCollection, m_oSyncUser.UserID, Guid.Empty);
             }
             else
             {
@@ -3654,7 +3654,7 @@ namespace ZALDETIA.ApplicationObject
 
             // No category check. The user's client ID list from the server replaces the local
             // user-to-client links.
-            if (m_oRemoteDataAccess.GetUsersToClients(ref clientList, m_oSyncUser.UserID) == APIC.AOK)
+            if (m_oRemoteDataAccess.GetUsersToClients(out clientList, m_oSyncUser.UserID) == APIC.AOK)
             {
                 if (clientList != null && clientList.Count > 0)
                     LogSyncMessage("Syncing UsersToClients");
@@ -3776,7 +3776,7 @@ namespace ZALDETIA.ApplicationObject
                         // A piece whose translation call does not return AOK is skipped without a
                         // message. The caller then receives a map with that piece missing, not an
                         // error.
-                        if (m_oRemoteDataAccess.GetTranslatedPrefsGlobalChanges(cfgID, pieceNumber, true, ref translatedPreference) == APIC.AOK)
+                        if (m_oRemoteDataAccess.GetTranslatedPrefsGlobalChanges(cfgID, pieceNumber, true, out translatedPreference) == APIC.AOK)
                         {
                             Dictionary<int, string> piecesToPref;
                             if (configIDTranslatedPreferences.ContainsKey(cfgID))
@@ -3809,7 +3809,7 @@ namespace ZALDETIA.ApplicationObject
                         // configurator is seen for the first time. Later pieces go into the
                         // dictionary that is already stored.
                         Dictionary<int, string> piecesToPref = new Dictionary<int, string>();
-                        if (m_oRemoteDataAccess.GetTranslatedPrefsGlobalChanges(cfgID, pieceNumber, false, ref translatedGlobalChange) == APIC.AOK)
+                        if (m_oRemoteDataAccess.GetTranslatedPrefsGlobalChanges(cfgID, pieceNumber, false, out translatedGlobalChange) == APIC.AOK)
                         {
                             if (configIDTranslatedGlobalChanges.ContainsKey(cfgID))
                             {
@@ -3894,7 +3894,7 @@ namespace ZALDETIA.ApplicationObject
             LogSyncMessage("Loading ProductTreeNodeOverlayImages to sync");
             ProductTreeOverlayImageToFilePathEntityList productTreeOverlayImageToFilePathEntities = null;
             //call web method to get the data
-            WeltaRia.WebCommon.ReturnCodes oReturnCode = m_oRemoteDataAccess.GetProductTreeOverlayImageToFilePaths(ref productTreeOverlayImageToFilePathEntities);
+            WeltaRia.WebCommon.ReturnCodes oReturnCode = m_oRemoteDataAccess.GetProductTreeOverlayImageToFilePaths(out productTreeOverlayImageToFilePathEntities);
             //check return code
             if (oReturnCode != WeltaRia.WebCommon.ReturnCodes.AOK)
             {
@@ -4058,7 +4058,7 @@ namespace ZALDETIA.ApplicationObject
             bool bErrorCondition = false;
             LeadTimeCodeList leadTimeCodes = null;
             LogSyncMessage("Loading LeadTimeCodes to sync");
-            if (m_oRemoteDataAccess.GetLeadTimeCodes(ref leadTimeCodes) == APIC.AOK)
+            if (m_oRemoteDataAccess.GetLeadTimeCodes(out leadTimeCodes) == APIC.AOK)
             {
                 try
                 {
@@ -4118,7 +4118,7 @@ namespace ZALDETIA.ApplicationObject
                 UserToTwoStepCompanyList twoStepCompanyList = new UserToTwoStepCompanyList();
 
                 LogSyncMessage("Loading UserToTwoStepCompany to sync");
-                if (m_oRemoteDataAccess.GetUsersToTwoStepCompanies(m_oSyncUser.UserID, clientList, ref twoStepCompanyList) == APIC.AOK)
+                if (m_oRemoteDataAccess.GetUsersToTwoStepCompanies(m_oSyncUser.UserID, clientList, out twoStepCompanyList) == APIC.AOK)
                 {
                     if (twoStepCompanyList != null && twoStepCompanyList.Count > 0)
                     {

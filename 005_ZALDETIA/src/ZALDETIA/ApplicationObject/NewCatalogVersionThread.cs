@@ -297,7 +297,7 @@ namespace ZALDETIA.ApplicationObject
                                         else
                                         {
                                             rules = m_oAppObject.LocalDataAccess.GetBrandVersionFilteringRules(clientID, VersionType.Catalog);
-                                            m_oAppObject.RemoteDataAccess.FillBrandVersionFilteringRules(newRegionID, out oInactiveBrandVersion, VersionType.Catalog);
+                                            m_oAppObject.RemoteDataAccess.FillBrandVersionFilteringRules(newRegionID, ref oInactiveBrandVersion, VersionType.Catalog);
                                         }
 
 
@@ -551,7 +551,7 @@ namespace ZALDETIA.ApplicationObject
                 else
                 {
                     rules = m_oAppObject.LocalDataAccess.GetBrandVersionFilteringRules(clientID, VersionType.Product);
-                    m_oAppObject.RemoteDataAccess.FillBrandVersionFilteringRules(newRegionID, out oInactiveBrandVersion, VersionType.Product);
+                    m_oAppObject.RemoteDataAccess.FillBrandVersionFilteringRules(newRegionID, ref oInactiveBrandVersion, VersionType.Product);
                 }
 
                 // With no brand list, one is built from the first client's rules. It then carries

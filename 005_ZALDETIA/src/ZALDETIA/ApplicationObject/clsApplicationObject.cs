@@ -24,14 +24,10 @@ namespace ZALDETIA.ApplicationObject
 	using PerformanceData = ZALDETIA.CommonLibrary.PerformanceData;
 	using ZALDETIA.ApplicationConfiguration;
 	using WeltaRia.Log;
-	using ZALDETIA.CommonUI.Log;
 	using WeltaRia.DaltaRix;
 	using ZALDETIA.CommonLibrary.Constants;
 	using WeltaRia.WebCommon;
-	using ZALDETIA.CommonUI.Login;
 	using ZALDETIA.CommonLibrary.ABTesting;
-    using ZALDETIA.CommonLibrary.PricingProfiles;
-    using ZALDETIA.CommonLibrary.Defaults;
     using System.Reflection;
     using System.Linq;
 
@@ -152,7 +148,7 @@ namespace ZALDETIA.ApplicationObject
 				this.oAC.ImageToolTipSizeForLineItemControl);
 
 			//initialize the RemoteDataAccess component
-			this.oRDA = new RemoteDataAccess(this.oAC, this.oUO);
+			this.oRDA = new ZALDETIA.RemoteDataAccess.RemoteDataAccess(this.oAC, this.oUO);
 
 			//initialize the LocalDataAccess component - moved before the RDA's initialization because, the local datastore as a potential database as well.
 			if(!parameters.SkipLocalDataAccessInitialization)
@@ -169,7 +165,7 @@ namespace ZALDETIA.ApplicationObject
 
 			//save the current directory to see if it changes after we create the prefs object.  This is the quick fix to have the
 			//apppath be the default directory in vendor mode.
-			string sPrefsDirectory = ApplicationPrefs.ApplicationPrefs.PreferencesDirectory;
+			string sPrefsDirectory = ZALDETIA.ApplicationPrefs.ApplicationPrefs.PreferencesDirectory;
 
 			//Now tell the preferences object where it lives, it can load the local copy, remote copy and the blended copy if necessary
 			//if the user has passed up a db directory, and we are on a terminal server set the pref directory to the db directory
@@ -177,7 +173,7 @@ namespace ZALDETIA.ApplicationObject
 			string sDir = this.oAC.UseSharedAppFolderForTerminalServices && ZALDETIA.CommonLibrary.TerminalServer.TerminalServer.IsTerminalSession() ? this.oAC.TerminalServerDatabaseDirectory : m_sAppPath;
 
 			// A trailing backslash is ensured so callers can append file names directly.
-			ApplicationPrefs.ApplicationPrefs.PreferencesDirectory = sDir.EndsWith("\\") ? sDir : sDir + @"\";
+			ZALDETIA.ApplicationPrefs.ApplicationPrefs.PreferencesDirectory = sDir.EndsWith("\\") ? sDir : sDir + @"\";
 			if (!parameters.FromWebService)
 			{
 				// Web-service sessions skip the preferences reload.
@@ -1189,7 +1185,7 @@ namespace ZALDETIA.ApplicationObject
 
 			if (CheckServer)
 			{
-				oReturnCode = this.RemoteDataAccess.GetClientDisclaimersForUser(ref disclaimers, userID, clientID);
+				oReturnCode = this.RemoteDataAccess.GetClientDisclaimersForUser(out disclaimers, userID, clientID);
 			}
 			else
 			{
@@ -1268,7 +1264,7 @@ namespace ZALDETIA.ApplicationObject
 		{
 			DateTime LocalTime = LocalDataAccess.GetClientExternalClientSearchUpdateTimeStamp(ClientID);
 			DateTime RemoteTime = DateTime.MinValue;
-			this.RemoteDataAccess.GetClientExternalClientSearchUpdateTimeStamp(ClientID, Vendor, ref RemoteTime);
+			this.RemoteDataAccess.GetClientExternalClientSearchUpdateTimeStamp(ClientID, Vendor, out RemoteTime);
 
 			//we need to check that the UpdateTimesStamp on the Remote as it might not be populated.
 			//if it is the minvalue the comparison will return -1
@@ -1303,7 +1299,7 @@ namespace ZALDETIA.ApplicationObject
 					DataAccessToUse = (clsDataAccess)this.LocalDataAccess.GetPKVendorDataAccess(oData.Vendor);
 				}
 
-				oReturnCode = this.RemoteDataAccess.GetLoginSynchronizationCategories(true, true, true, oData.Vendor, ref LoginSyncCategories);
+				oReturnCode = this.RemoteDataAccess.GetLoginSynchronizationCategories(true, true, true, oData.Vendor, out LoginSyncCategories);
 
 				// Falling back to All sets the categories only. oReturnCode stays non-AOK, so
 				// every later step gated on oReturnCode == AOK is skipped in this run.
@@ -1559,7 +1555,7 @@ namespace ZALDETIA.ApplicationObject
 
 							if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncUsersToCompanies))
 							{
-								oReturnCode = this.RemoteDataAccess.GetUsersToTwoStepCompanies(this.User.UserID, LocalList, ref UserToTwoStepCompanies);
+								oReturnCode = this.RemoteDataAccess.GetUsersToTwoStepCompanies(this.User.UserID, LocalList, out UserToTwoStepCompanies);
 							}
 							else
 							{
@@ -2034,7 +2030,7 @@ namespace ZALDETIA.ApplicationObject
 							{
 								clientIDs.Add(LocalList[i].ClientID);
 							}
-							oReturnCode = this.RemoteDataAccess.GetInstallationCategories(ref InstallationCategories, true, -1, false, clientIDs);
+							oReturnCode = this.RemoteDataAccess.GetInstallationCategories(ref InstallationCategories, true, -1, false, clientIDs, null);
 						}
 						else
 						{
@@ -2283,14 +2279,14 @@ namespace ZALDETIA.ApplicationObject
                             // A rule whose version is not installed locally is replaced by the
                             // first available version that is installed. If none is installed the
                             // rule is dropped.
-                            if (!this.LocalDataAccess.CheckForPKVersion(configuratorID, filterRule.BrandVersion, true, false, brandIDs, true, ref remoteUnits))
+                            if (!this.LocalDataAccess.CheckForPKVersion(configuratorID, filterRule.BrandVersion, true, false, brandIDs, true, out remoteUnits))
                             {
                                 var versionList = this.RemoteDataAccessSQL.GetAvailableBrandVersionsByClient(clientID, filterRule.BrandID, filterRule.BrandVersion);
                                 VersionFilterRule versionFilterRule = null;
 
                                 foreach (VersionFilterRule versionFilter in versionList)
                                 {
-                                    if (this.LocalDataAccess.CheckForPKVersion(configuratorID, versionFilter.BrandVersion, true, false, brandIDs, true, ref remoteUnits))
+                                    if (this.LocalDataAccess.CheckForPKVersion(configuratorID, versionFilter.BrandVersion, true, false, brandIDs, true, out remoteUnits))
                                     {
                                         versionFilterRule = versionFilter;
                                         break;
@@ -2727,12 +2723,12 @@ namespace ZALDETIA.ApplicationObject
 	        return latestBrandVersion;
 	    }
 
-	    public bool LinePKVersionIsNotLatest(Guid clientID, ConfiguratorStruct cs, int brandID, Guid lineVersionID, int lineVersionNumber)
+	    public bool LinePKVersionIsNotLatest(Guid clientID, CommonLibrary.ConfiguratorStruct cs, int brandID, Guid lineVersionID, int lineVersionNumber)
 	    {
 	        var latestConfiguratorVersion = cs.Version;
 	        var latestFilterVersion = -1;
 	        bool applicableToFiltering = false;
-            if (cs.ConfiguratorType == ConfiguratorTypes.WindowAndDoor && 
+            if ((ConfiguratorTypes)cs.ConfiguratorType == ConfiguratorTypes.WindowAndDoor && 
                 this.LocalDataAccess != null && 
                 this.DataAccess.CatalogVersionFilteringRulesEnabled)
             {
@@ -2936,7 +2932,7 @@ namespace ZALDETIA.ApplicationObject
 			if (this.m_oCachedPreferenceGroup.PreferenceGroups == null || ClientID != this.m_oCachedPreferenceGroup.ClientID || ParentClientID != this.m_oCachedPreferenceGroup.ParentClientID)
 			{
 				// The allowed brands are read again from data access on every reload.
-				PrefGroupsList = PreferenceGroupHelper.LoadGroups(this, PreferenceTypes.Client, ClientID, ParentClientID, this.User, this.DataAccess.GetBrandsAllowed(this.AppConfig.BrandFilter, this.User.UserID, ClientID, true), AppConfig.UseProductGroupDates, true);
+				PrefGroupsList = PreferenceGroupHelper.LoadGroups(this, CommonLibrary.PreferenceTypes.Client, ClientID, ParentClientID, this.User, this.DataAccess.GetBrandsAllowed(this.AppConfig.BrandFilter, this.User.UserID, ClientID, true), AppConfig.UseProductGroupDates, true);
 				this.m_oCachedPreferenceGroup.ClientID = ClientID;
 				this.m_oCachedPreferenceGroup.ParentClientID = ParentClientID;
 				this.m_oCachedPreferenceGroup.PreferenceGroups = PrefGroupsList;

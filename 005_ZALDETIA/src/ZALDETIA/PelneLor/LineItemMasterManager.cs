@@ -35,7 +35,7 @@ namespace ZALDETIA.PelneLor{
 						}
 					}
 				} catch(Exception ex){
-                    ZALDETIABox.Show(ex.Message);
+                    ZALDETIABox.Show(ex.Message, string.Empty);
 				}
 			}
 			return bRetval;

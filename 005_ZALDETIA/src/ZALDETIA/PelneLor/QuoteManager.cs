@@ -4,13 +4,10 @@ using System.Collections;
 using ZALDETIA.IDataAccess;
 using System.Drawing;
 using System.Windows.Forms;
-using ZALDETIA.UserManagementDataAccess;
-using ZALDETIA.ApplicationQueryInterface;
 using ZALDETIA.ApplicationPrefs;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonUI;
 
 namespace ZALDETIA.PelneLor
 {

@@ -5,5 +5,11 @@ namespace WeltaRia.WebCommon
     {
         public int BusinessSegmentID { get; set; }
         public string BusinessSegmentName { get; set; }
+
+        /// <summary>The list in the service's XML reply.</summary>
+        public static BusinessSegmentDataList LoadSerialization(string xml)
+        {
+            return (BusinessSegmentDataList)new System.Xml.Serialization.XmlSerializer(typeof(BusinessSegmentDataList)).Deserialize(new System.IO.StringReader(xml));
+        }
     }
 }

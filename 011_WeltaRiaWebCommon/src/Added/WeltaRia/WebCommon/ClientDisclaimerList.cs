@@ -16,5 +16,6 @@ namespace WeltaRia.WebCommon
             if (items != null)
                 AddRange(items);
         }
+        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<ClientDisclaimer> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<ClientDisclaimer>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
     }
 }

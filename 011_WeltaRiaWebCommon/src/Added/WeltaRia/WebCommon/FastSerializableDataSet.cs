@@ -5,5 +5,23 @@ namespace WeltaRia.WebCommon
 {
     public class FastSerializableDataSet : DataSet
     {
+        /// <summary>
+        /// A data set holding one empty table of that name.
+        /// </summary>
+        public static FastSerializableDataSet GetEmptyDataSetWithTable(string tableName)
+        {
+            FastSerializableDataSet data = new FastSerializableDataSet();
+            data.Tables.Add(tableName);
+            return data;
+        }
+
+        /// <summary>
+        /// Fills the data set from the bytes the server sends (its XML with the schema).
+        /// </summary>
+        public void LoadSerialization(byte[] data)
+        {
+            using (System.IO.MemoryStream stream = new System.IO.MemoryStream(data))
+                ReadXml(stream, XmlReadMode.ReadSchema);
+        }
     }
 }

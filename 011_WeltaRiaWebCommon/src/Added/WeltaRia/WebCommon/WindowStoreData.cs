@@ -7,5 +7,11 @@ namespace WeltaRia.WebCommon
         public string WindowStoreName { get; set; }
         public string WindowStoreNumber { get; set; }
         public string City { get; set; }
+
+        /// <summary>The list in the service's XML reply.</summary>
+        public static WindowStoreDataList LoadSerialization(string xml)
+        {
+            return (WindowStoreDataList)new System.Xml.Serialization.XmlSerializer(typeof(WindowStoreDataList)).Deserialize(new System.IO.StringReader(xml));
+        }
     }
 }

@@ -40,5 +40,21 @@ namespace WeltaRia.WebCommon
                 if (property.CanWrite && property.CanRead && property.GetIndexParameters().Length == 0)
                     property.SetValue(target, property.GetValue(loaded));
         }
+
+        /// <summary>
+        /// The XML form as the bytes the remoted data access passes (UTF-8).
+        /// </summary>
+        public static byte[] GetBinarySerialization<T>(T data)
+        {
+            return Encoding.UTF8.GetBytes(GetSerialization(data));
+        }
+
+        /// <summary>
+        /// The XML that GetBinarySerialization's bytes hold; null for none.
+        /// </summary>
+        public static string FromBinary(byte[] data)
+        {
+            return data == null || data.Length == 0 ? null : Encoding.UTF8.GetString(data);
+        }
     }
 }

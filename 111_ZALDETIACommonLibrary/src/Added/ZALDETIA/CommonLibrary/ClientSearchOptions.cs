@@ -8,5 +8,14 @@ namespace ZALDETIA.CommonLibrary
         {
             return WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this);
         }
+        public string BillToSearchString { get; set; }
+        public string ExtraField4SearchString { get; set; }
+        public byte[] GetBinarySerialization() { return System.Text.Encoding.UTF8.GetBytes(WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this)); }
+        public string IntegrationIDSearchString { get; set; }
+        public bool IsManufacturer { get; set; }
+        public string NameSearchString { get; set; }
+        public bool OnlyParentClients { get; set; }
+        public System.Guid RestrictByParentClient { get; set; }
+        public System.Guid UserID { get; set; }
     }
 }

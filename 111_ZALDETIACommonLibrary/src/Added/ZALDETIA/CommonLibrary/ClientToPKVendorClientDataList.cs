@@ -5,5 +5,20 @@ namespace ZALDETIA.CommonLibrary
 {
     public class ClientToPKVendorClientDataList : List<ClientToPKVendorClientData>
     {
+        public System.Guid ClientID { get; set; }
+        public byte[] GetBinarySerialization() { return System.Text.Encoding.UTF8.GetBytes(WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this)); }
+        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<ClientToPKVendorClientData> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<ClientToPKVendorClientData>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
+
+        public ClientToPKVendorClientDataList()
+        {
+        }
+
+        /// <summary>
+        /// The (so far empty) list of that client's PK vendor clients.
+        /// </summary>
+        public ClientToPKVendorClientDataList(System.Guid clientID)
+        {
+            ClientID = clientID;
+        }
     }
 }

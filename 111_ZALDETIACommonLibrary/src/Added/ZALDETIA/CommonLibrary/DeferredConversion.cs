@@ -9,6 +9,17 @@ namespace ZALDETIA.CommonLibrary
         LineItemCustomerPriceMods,
         MD5Hash,
         LineItemPriceModsPhase1 = LineItemPriceMods,
-        LineItemCustomerPriceModsPhase1 = LineItemCustomerPriceMods
+        LineItemCustomerPriceModsPhase1 = LineItemCustomerPriceMods,
+        CheckpointZeroThousandth = 5,
+        LineItemCustomerPriceModString = 6,
+        LineItemData = 7,
+        LineItemPriceModString = 8,
+        LineItemPricingModCustomerData = 9,
+        LineItemPricingModData = 10,
+        LineItemPromotions = 11,
+        LineItemTableSchemaVersion2Optional = 12,
+        LineItemTableSchemaVersion2Required = 13,
+        LineItemCustomerPricingMods = LineItemCustomerPriceMods,
+        LineItemPricingMods = LineItemPriceMods,
     }
 }

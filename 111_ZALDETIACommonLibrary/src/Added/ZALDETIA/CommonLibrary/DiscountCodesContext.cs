@@ -20,6 +20,8 @@ namespace ZALDETIA.CommonLibrary
         FreightDealerPrice = CustomerListPrice,
         Customer = CustomerListPrice,
         PartialDiscount = CustomerListPrice,
-        Site = CustomerListPrice
+        Site = CustomerListPrice,
+        Pricing = CustomerListPrice,
+        FinalBuild = Discount
     }
 }

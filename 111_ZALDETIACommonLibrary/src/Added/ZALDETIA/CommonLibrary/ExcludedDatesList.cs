@@ -16,5 +16,6 @@ namespace ZALDETIA.CommonLibrary
             if (items != null)
                 AddRange(items);
         }
+        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<ExcludedDates> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<ExcludedDates>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
     }
 }

@@ -9,6 +9,7 @@ namespace ZALDETIA.CommonLibrary
         DELETE,
         /// <summary>Only the hash codes of its unit configuration and drawing changed.</summary>
         UpdateHashCode,
-        Change = UPDATE
+        Change = UPDATE,
+        New = ADD, Insert = ADD, Update = UPDATE, Modified = UPDATE, Delete = DELETE
     }
 }

@@ -14,5 +14,6 @@ namespace ZALDETIA.CommonLibrary
 
         public int ID { get; set; }
         public string Name { get; set; } = string.Empty;
+        public byte[] GetBinarySerialization() { return System.Text.Encoding.UTF8.GetBytes(WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this)); }
     }
 }

@@ -16,5 +16,26 @@ namespace ZALDETIA.CommonLibrary
             if (items != null)
                 AddRange(items);
         }
+        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<QuoteWFInfo> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<QuoteWFInfo>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
+        public int TotalQuoteCount { get; set; }
+        /// <summary>Orders the list by the chosen field, ascending.</summary>
+        public void Sort(QuoteWFInfoSortOptions option)
+        {
+            switch (option)
+            {
+                case QuoteWFInfoSortOptions.ClientName: Sort((a, b) => string.Compare(a.ClientName, b.ClientName, System.StringComparison.CurrentCultureIgnoreCase)); break;
+                case QuoteWFInfoSortOptions.StartDate: Sort((a, b) => a.StartDate.CompareTo(b.StartDate)); break;
+                case QuoteWFInfoSortOptions.EndDate: Sort((a, b) => a.StartDate.AddDays(a.TotalDays).CompareTo(b.StartDate.AddDays(b.TotalDays))); break;
+                case QuoteWFInfoSortOptions.NextTaskDueDate: Sort((a, b) => a.NextDueDate.CompareTo(b.NextDueDate)); break;
+                default: Sort((a, b) => a.LastUpdated.CompareTo(b.LastUpdated)); break;
+            }
+        }
+
+        public new QuoteWFInfoList GetRange(int index, int count)
+        {
+            QuoteWFInfoList page = new QuoteWFInfoList();
+            page.AddRange(base.GetRange(index, count));
+            return page;
+        }
     }
 }

@@ -16,5 +16,6 @@ namespace ZALDETIA.CommonLibrary
             if (items != null)
                 AddRange(items);
         }
+        public string GetSerialization() { return WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this); }
     }
 }

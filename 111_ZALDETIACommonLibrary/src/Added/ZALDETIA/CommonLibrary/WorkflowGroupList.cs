@@ -16,5 +16,6 @@ namespace ZALDETIA.CommonLibrary
             if (items != null)
                 AddRange(items);
         }
+        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<WorkflowGroup> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<WorkflowGroup>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
     }
 }

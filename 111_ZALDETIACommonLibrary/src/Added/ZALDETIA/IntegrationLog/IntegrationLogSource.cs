@@ -3,5 +3,7 @@ namespace ZALDETIA.IntegrationLog
 {
     public class IntegrationLogSource
     {
+        public int ID { get; set; }
+        public string Name { get; set; }
     }
 }

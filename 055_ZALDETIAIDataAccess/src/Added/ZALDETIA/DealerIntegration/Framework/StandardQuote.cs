@@ -4,5 +4,36 @@ namespace ZALDETIA.DealerIntegration.Framework
 {
     public class StandardQuote
     {
+        public AdditionalFieldList AdditionalFields { get; set; } = new AdditionalFieldList();
+        public System.Guid ClientID { get; set; }
+        public string ClientIntegrationID { get; set; }
+        public string ClientName { get; set; }
+        public string ContactXML { get; set; }
+        public System.DateTime CreationDate { get; set; }
+        public string CurrencyName { get; set; }
+        public string DealerPONumber { get; set; }
+        public string IntegrationID { get; set; }
+        public System.DateTime LastServerUpdate { get; set; }
+        public StandardLineItemMasterList LineItemMasters { get; set; } = new StandardLineItemMasterList();
+        public System.DateTime OrderDate { get; set; }
+        public string PONumber { get; set; }
+        public string PayTermsCode { get; set; }
+        public string ProjectName { get; set; }
+        public string ProjectOwnerXML { get; set; }
+        public string QuoteHeaderXML { get; set; }
+        public System.Guid QuoteID { get; set; }
+        public string QuoteName { get; set; }
+        public string QuoteNumber { get; set; }
+        public StandardQuotePaymentList QuotePayments { get; set; } = new StandardQuotePaymentList();
+        public System.DateTime RequestDate { get; set; }
+        public string SalesRepCode { get; set; }
+        public System.DateTime ShipDate { get; set; }
+        public string ShippingBranch { get; set; }
+        public string ShippingMethod { get; set; }
+        public string ShippingZone { get; set; }
+        public int Status { get; set; }
+        public string TaxCode { get; set; }
+        public System.Guid UserID { get; set; }
+        public string UserName { get; set; }
     }
 }

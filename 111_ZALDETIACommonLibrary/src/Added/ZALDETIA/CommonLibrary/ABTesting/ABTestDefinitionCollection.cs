@@ -27,5 +27,12 @@ namespace ZALDETIA.CommonLibrary.ABTesting
                 tests.Add(definition);
             return tests;
         }
+
+        public void LoadBinarySerialization(byte[] data)
+        {
+            Clear();
+            foreach (ABTestDefinition definition in LoadSerialization(WeltaRia.WebCommon.XmlPropertySerialization.FromBinary(data)))
+                Add(definition);
+        }
     }
 }

@@ -4,5 +4,7 @@ namespace ZALDETIA.CommonLibrary.CentralizedProductFiltering
 {
     public class CentralizedProductFilterRuleForStoreView : CentralizedProductFilterRuleForAdmin
     {
+        public int BrandID { get; set; }
+        public string BrandName { get; set; }
     }
 }

@@ -162,5 +162,24 @@ namespace ZALDETIA.CommonLibrary.CentralizedProductFiltering
             foreach (CentralizedProductFilterRuleSet set in Values)
                 set.BuildFilterRulesHashTable();
         }
+
+        /// <summary>
+        /// The sets as bytes (UTF-8 XML): one CentralizedProductFilterRuleSet element each, keyed by its BrandId.
+        /// </summary>
+        public void LoadBinarySerialization(byte[] data)
+        {
+            Clear();
+            string xml = WeltaRia.WebCommon.XmlPropertySerialization.FromBinary(data);
+            if (xml == null)
+                return;
+            XmlDocument document = new XmlDocument();
+            document.LoadXml(xml);
+            foreach (XmlNode node in document.DocumentElement.ChildNodes)
+            {
+                CentralizedProductFilterRuleSet set = new CentralizedProductFilterRuleSet();
+                set.LoadSerialization(node);
+                this[set.BrandId] = set;
+            }
+        }
     }
 }

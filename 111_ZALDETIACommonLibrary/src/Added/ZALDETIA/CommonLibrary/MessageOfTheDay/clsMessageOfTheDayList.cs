@@ -16,5 +16,7 @@ namespace ZALDETIA.CommonLibrary.MessageOfTheDay
             if (items != null)
                 AddRange(items);
         }
+        public byte[] GetBinarySerialization() { return System.Text.Encoding.UTF8.GetBytes(WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this)); }
+        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<clsMessageOfTheDay> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<clsMessageOfTheDay>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
     }
 }

@@ -5,6 +5,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
     public enum ManufacturingStatus
     {
         NotYetManufactured = 0,
-        Manufactured = 2
+        Manufactured = 2,
+        Approved = 3,
+        Canceled = 4,
     }
 }

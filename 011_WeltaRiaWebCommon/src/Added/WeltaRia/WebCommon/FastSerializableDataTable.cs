@@ -1,0 +1,18 @@
+// FastSerializableDataTable: missing from the first commit; written from its callers (121 RemotedDataAccessSQL.18/.23):
+// a DataTable the server hands back, in the form FastSerializableDataSet uses (its XML with the schema).
+using System.Data;
+
+namespace WeltaRia.WebCommon
+{
+    public class FastSerializableDataTable : DataTable
+    {
+        /// <summary>
+        /// Fills the table from the bytes the server sends.
+        /// </summary>
+        public void LoadSerialization(byte[] data)
+        {
+            using (System.IO.MemoryStream stream = new System.IO.MemoryStream(data))
+                ReadXml(stream);
+        }
+    }
+}

@@ -1,0 +1,13 @@
+// SqlParameterInfo: a parameter of an advanced search's SQL (name, type, value); missing from the first commit;
+// written from its callers (121 RemoteDataAccessSQL.32 via SqlSearchParameters.SqlParameters).
+using System.Data;
+
+namespace ZALDETIA.CommonLibrary.AdvancedSearch
+{
+    public class SqlParameterInfo
+    {
+        public string Name { get; set; }
+        public SqlDbType Type { get; set; }
+        public object Value { get; set; }
+    }
+}

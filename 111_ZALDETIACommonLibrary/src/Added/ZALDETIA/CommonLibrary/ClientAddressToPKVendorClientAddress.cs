@@ -1,0 +1,19 @@
+// ClientAddressToPKVendorClientAddress: one of a client's ship addresses mapped to the PK vendor's address for it;
+// missing from the first commit; written from its callers (121 RemoteDataAccessSQL.95, ClientToPKVendorClientData).
+using System;
+using System.Collections.Generic;
+
+namespace ZALDETIA.CommonLibrary
+{
+    public class ClientAddressToPKVendorClientAddress
+    {
+        public Guid ShipAddressID { get; set; }
+        public string ShipAddressName { get; set; }
+        public Guid PKVendorShipAddressID { get; set; }
+        public string PKVendorShipAddressName { get; set; }
+    }
+
+    public class ClientAddressToPKVendorClientAddressList : List<ClientAddressToPKVendorClientAddress>
+    {
+    }
+}

@@ -1,0 +1,8 @@
+// FENMEROEvent: missing from the first commit; written from its callers (273's GetEventData programming point, which
+// gives the scheduling calendar the event data of a quote; the default one is empty).
+namespace ZALDETIA.CommonLibrary.Scheduling
+{
+    public class FENMEROEvent
+    {
+    }
+}

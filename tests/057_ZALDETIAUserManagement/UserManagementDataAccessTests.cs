@@ -1,0 +1,82 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Text;
+using System.Threading.Tasks;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.UserManagement;
+using ZALDETIA.Versioning;
+
+namespace Suite.Tests
+{
+  public class UserManagementDataAccessTests
+  {
+    // The client asks the user management service who holds a client's lock: it finds a live server (IsAlive), has the
+    // secure service set up versioning, sends the call as SOAP and reads the holder, the time and the refusal back.
+    [Fact]
+    public void ClientLockHolderIsReadFromTheService()
+    {
+      var tcp = new TcpListener(IPAddress.Loopback, 0);
+      tcp.Start();
+      int port = ((IPEndPoint)tcp.LocalEndpoint).Port;
+      tcp.Stop();
+      var listener = new HttpListener();
+      listener.Prefixes.Add("http://127.0.0.1:" + port + "/");
+      listener.Start();
+      var requests = new List<string>();
+      var replies = new Dictionary<string, string>
+      {
+        { "IsAlive", "<IsAliveResult>true</IsAliveResult>" },
+        { "InitializeVersioning", "<InitializeVersioningResult>Success</InitializeVersioningResult>" },
+        { "GetClientLock", "<GetClientLockResult>Success</GetClientLockResult><LockedByUserName>jdoe</LockedByUserName><LockedTime>2026-03-04T05:06:07</LockedTime><Success>false</Success>" },
+      };
+      Task.Run(() =>
+      {
+        while (listener.IsListening)
+        {
+          HttpListenerContext ctx;
+          try { ctx = listener.GetContext(); } catch { return; }
+          string action = ctx.Request.Headers["SOAPAction"].Trim('"').Substring("http://tempuri.org/".Length);
+          lock (requests) requests.Add(ctx.Request.Url.AbsolutePath + " " + new StreamReader(ctx.Request.InputStream).ReadToEnd());
+          byte[] reply = Encoding.UTF8.GetBytes("<?xml version=\"1.0\" encoding=\"utf-8\"?><soap:Envelope xmlns:soap=\"http://schemas.xmlsoap.org/soap/envelope/\"><soap:Body><" +
+            action + "Response xmlns=\"http://tempuri.org/\">" + replies[action] + "</" + action + "Response></soap:Body></soap:Envelope>");
+          ctx.Response.ContentType = "text/xml; charset=utf-8";
+          ctx.Response.ContentLength64 = reply.Length;
+          ctx.Response.OutputStream.Write(reply, 0, reply.Length);
+          ctx.Response.Close();
+        }
+      });
+      string dir = Path.Combine(Path.GetTempPath(), "um-" + Guid.NewGuid().ToString("N"));
+      Directory.CreateDirectory(dir);
+      try
+      {
+        new ZALDETIA.CommonLibrary.Security.Encryption().Encrypt("<CONFIGURATION/>", Path.Combine(dir, "Paradigm.config.enc"));
+        File.WriteAllText(Path.Combine(dir, "paradigmIP.config"), "<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:" + port +
+          "/\" UserManagement=\"usermanagementservices.asmx\" SecureService=\"secureservices.asmx\"/></CONFIGURATION>");
+        var dataAccess = new UserManagementDataAccess(new clsApplicationConfiguration(dir), new ZALDETIA.User.clsUser());
+        Guid clientID = Guid.NewGuid();
+
+        Assert.False(dataAccess.GetClientLock(clientID, Guid.NewGuid(), out string lockedBy, out DateTime lockedTime));
+        Assert.Equal("jdoe", lockedBy);
+        Assert.Equal(new DateTime(2026, 3, 4, 5, 6, 7), lockedTime);
+        Assert.Contains(requests, r => r.StartsWith("/usermanagementservices.asmx ") && r.Contains("<clientID>" + clientID + "</clientID>"));
+      }
+      finally
+      {
+        listener.Stop();
+        ApplicationVersioning.ResetServerVersioning();
+        Directory.Delete(dir, true);
+      }
+    }
+
+    // Without any server configured no data access is made.
+    [Fact]
+    public void NoConfiguredServerIsRefused()
+    {
+      Assert.Throws<RemoteDataAccessException>(() => new UserManagementDataAccess(new clsApplicationConfiguration(null, true), null));
+    }
+  }
+}
