@@ -1,8 +1,4 @@
-using WeltaRia.FormsManager;
-using WeltaRia.SqlManager;
 using System.Windows.Forms;
-using ILOG.CPLEX;
-using WeltaRia.BusinessRules;
 using System.Timers;
 using WeltaRia.ProgrammingPoints;
 using System.Web;

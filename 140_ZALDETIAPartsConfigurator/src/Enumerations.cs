@@ -16,7 +16,8 @@ namespace ZALDETIA.PartsConfigurator
         /// <summary>
         /// THe part is a custom part created by the user
         /// </summary>
-        Custom
+        Custom,
+        Stocked = Stock
     }
 
     /// <summary>
@@ -39,7 +40,13 @@ namespace ZALDETIA.PartsConfigurator
         /// <summary>
         /// Use the CustomChildrenTypeID variable on the part tree node instance to retrieve a custom children type from the SystemVariable.CustomChildrenTypes
         /// </summary>
-        Custom
+        Custom,
+        /// <summary>
+        /// A grouping node (Type = 0 in the tree table) that holds other nodes and never parts.
+        /// </summary>
+        Spacer,
+        Root = PartBrowserRoot,
+        Node = Normal
     }
 
     /// <summary>
@@ -72,7 +79,12 @@ namespace ZALDETIA.PartsConfigurator
         /// </summary>
         Stock = 0,
         NonStock,
-        Both
+        Both,
+        StockOnly = Stock,
+        NonStockOnly = NonStock,
+        StockAndNonStock = Both,
+        ClientsOnlyShowStockItems = Stock,
+        ClientsOnlyShowNonStockItems = NonStock
     }
 
     /// <summary>
@@ -92,7 +104,11 @@ namespace ZALDETIA.PartsConfigurator
         /// <summary>
         /// Sorts by Part.Description, treating null as an empty string.
         /// </summary>
-        PartDescription
+        PartDescription,
+        /// <summary>
+        /// Sorts by Part.PartID, in the query only (PartListSorter leaves the order as it is).
+        /// </summary>
+        PartID
     }
 
     /// <summary>
@@ -109,6 +125,11 @@ namespace ZALDETIA.PartsConfigurator
         /// <summary>
         /// Stock unit - stock unit context is available
         /// </summary>
-        StockUnit
+        StockUnit,
+        /// <summary>
+        /// Tree browsing without the spacer nodes (Type = 0); the data access restricts the tree for it.
+        /// </summary>
+        ActionCenter,
+        ElectricalComponent = ActionCenter
     }
 }

@@ -1,5 +1,3 @@
-using ZALDETIA.PartsConfigurator.APICall;
-using ZALDETIA.PartsConfigurator.Data.Interfaces;
 using System;
 using System.Data;
 using System.Data.Common;

@@ -1186,7 +1186,7 @@ namespace ZALDETIA.PartsConfigurator.Data
 
 		/// <summary>
 		/// Renders a boolean literal for the query text. With no provider type it gives 1 or 0.
-		/// With SqlServer it gives the words true or false. Any other provider throws, so callers
+		/// With JetOleDb (a local Access database) it gives the words true or false. Any other provider throws, so callers
 		/// must only pass a provider type this switch handles.
 		/// </summary>
 		private static string GetBooleanValueForQuery(DataProviderType? providerType, bool value)
@@ -1196,7 +1196,7 @@ namespace ZALDETIA.PartsConfigurator.Data
 
 			switch (providerType.Value)
 			{
-				case DataProviderType.SqlServer:
+				case DataProviderType.JetOleDb:
 					return (value) ? "true" : "false";
 
 				default:
@@ -1206,7 +1206,7 @@ namespace ZALDETIA.PartsConfigurator.Data
 
 		/// <summary>
 		/// Renders "now" for the query text, following the same provider rules as
-		/// GetBooleanValueForQuery: GetDate() with no provider type, Now() with SqlServer, and an
+		/// GetBooleanValueForQuery: GetDate() with no provider type, Now() with JetOleDb, and an
 		/// exception otherwise.
 		/// </summary>
 		private static string GetCurrentDateValueForQuery(DataProviderType? providerType)
@@ -1216,7 +1216,7 @@ namespace ZALDETIA.PartsConfigurator.Data
 
 			switch (providerType.Value)
 			{
-				case DataProviderType.SqlServer:
+				case DataProviderType.JetOleDb:
 					return "Now()";
 
 				default:
@@ -1252,7 +1252,7 @@ namespace ZALDETIA.PartsConfigurator.Data
 		/// <summary>
 		/// Runs a database callback with an open connection. With no provider type, the connection
 		/// string goes to the SqlServerRetry policy, which owns the connection and retries. With
-		/// SqlServer, a single OleDbConnection is opened and disposed here, without retry. Any
+		/// JetOleDb, a single OleDbConnection is opened and disposed here, without retry. Any
 		/// other provider throws NotSupportedException.
 		/// </summary>
 		private static TResult ExecuteWithRetry<TResult>(PartsDatabaseInfo partsDatabaseInfo, Func<DbConnection, TResult> process)
@@ -1266,7 +1266,7 @@ namespace ZALDETIA.PartsConfigurator.Data
 
 			switch (partsDatabaseInfo.DataProviderType.Value)
 			{
-				case DataProviderType.SqlServer:
+				case DataProviderType.JetOleDb:
 					// client: connection would have been created by ZALDETIA.CommonLibrary.DataAccess
 					using (var conn = new OleDbConnection(partsDatabaseInfo.DatabaseConnectionString))
 					{

@@ -7,7 +7,6 @@ using System.Data.SqlClient;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.Configurators.PartsConfiguratorLibrary;
 using ZALDETIA.PartsConfigurator;
 
 using ZALDETIA.User;
@@ -20,7 +19,7 @@ using FENMERO.ParadigmSqlRetry.SqlServer;
 
 namespace ZALDETIA.PartsConfigurator.Data
 {
-    public class RemoteDataAccess : PartsDataAccessInterface.IDataAccess
+    public class RemoteDataAccess : IDataAccess
     {
         #region CovertedFromDataAccess
 

@@ -16,16 +16,11 @@ using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
 using WeltaRia.Common;
-using WeltaRia.WebCommon.DataAccess.EF;
-using ZALDETIA.UserConfiguration;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.StockUnitDataAccess;
-using WeltaRia.ProgrammingPointHelpers;
-using ZALDETIA.ResourceScheduling;
 using AProgrammingPointsResources;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.Product.Common;
 
 namespace WeltaRia.ProgrammingPoints
 {
@@ -1996,7 +1991,7 @@ namespace WeltaRia.ProgrammingPoints
 			{
 				DataSet ds = new DataSet();
 
-				ReturnCodes status = oAppObject.RemoteDataAccess.GetAllClients(ref ds, Filter, CheckForSubAccounts);
+				ReturnCodes status = oAppObject.RemoteDataAccess.GetAllClients(out ds, Filter, CheckForSubAccounts);
 
 				if (status != ReturnCodes.RecordsInDataSetAndAppended)
 					return oAppObject.LocalDataAccess.GetAllClients(false, Filter, CheckForSubAccounts);
@@ -2015,7 +2010,7 @@ namespace WeltaRia.ProgrammingPoints
 					 (AppObject.User.ManufacturerRestrictedClients && AppObject.AppConfig.AllowInternalUserClientAssociations))
 			{
 				DataSet ds = new DataSet();
-				ReturnCodes status = AppObject.RemoteDataAccess.GetAllClients(ref ds, Filter, searchFields, CheckForSubAccounts);
+				ReturnCodes status = AppObject.RemoteDataAccess.GetAllClients(out ds, Filter, searchFields, CheckForSubAccounts);
 
 				if (status != ReturnCodes.RecordsInDataSetAndAppended)
 					return AppObject.LocalDataAccess.GetAllClients(false, Filter, searchFields, CheckForSubAccounts);
@@ -2040,7 +2035,7 @@ namespace WeltaRia.ProgrammingPoints
 			{
 				DataSet ds = new DataSet();
 				// This overload returns the remote result as-is, with no local fallback.
-				AppObject.RemoteDataAccess.GetAllClients(ref ds, Filter, searchFields, CheckForSubAccounts, SearchShipAddresses);
+				AppObject.RemoteDataAccess.GetAllClients(out ds, Filter, searchFields, CheckForSubAccounts, SearchShipAddresses);
 				return ds;
 			}
 			else
@@ -2737,7 +2732,7 @@ namespace WeltaRia.ProgrammingPoints
 				clsLineItemMaster lim = Params.Quote.LineItemMasters[i];
 				for (int j = 0; j < lim.LineItems.Count; j++)
 				{
-					UpdateLineItemWarrantiesData lineItemParams = new UpdateLineItemWarrantiesData(lim.LineItems[j], Params.AppObject, Params.Quote, lim, Params.Context, Params.SetStatuses);
+					UpdateLineItemWarrantiesData lineItemParams = new UpdateLineItemWarrantiesData((clsLineItem)lim.LineItems[j], Params.AppObject, Params.Quote, lim, Params.Context, Params.SetStatuses);
 					UpdateLineItemWarranties(lineItemParams);
 				}
 			}
@@ -2974,7 +2969,7 @@ namespace WeltaRia.ProgrammingPoints
 						// The margin range checks run against the new charge's own markup fields
 						// before it is added, and their outputs feed SetMarginPreferences.
 						amtCalculated = PricingShared.CheckMarginAmtRange(quote.ClientID, quote.TwoStepCompanyID, (float)clientMarkupSC.MarkupAmt, out ioAmt, out ioAmtPct, appObject.DataAccess);
-						pctCalculated = PricingShared.CheckMarginPctRange(quote.ClientID, quote.TwoStepCompanyID, (float)clientMarkupSC.MarkupPct, ref ioPct, ref ioPctAmt, appObject.DataAccess);
+						pctCalculated = PricingShared.CheckMarginPctRange(quote.ClientID, quote.TwoStepCompanyID, (float)clientMarkupSC.MarkupPct, out ioPct, out ioPctAmt, appObject.DataAccess);
 
 						// Preferences conditions for quote client markup.
 						Pricing.SetMarginPreferences(quote, clientMarkupSC, ioAmt, ioAmtPct, ioPct, ioPctAmt, pctCalculated, amtCalculated, preferenceList);
@@ -3204,7 +3199,7 @@ namespace WeltaRia.ProgrammingPoints
 					clsPreferencesList preferenceList = oAppObject.DataAccess.GetQuotePreferences(oQuote.QuotationID, true);
 
 					amtCalculated = PricingShared.CheckMarginAmtRange(oQuote.ClientID, oQuote.TwoStepCompanyID, (float)pkCustomSetupCharge.MarkupAmt, out ioAmt, out ioAmtPct, oAppObject.DataAccess);
-					pctCalculated = PricingShared.CheckMarginPctRange(oQuote.ClientID, oQuote.TwoStepCompanyID, (float)pkCustomSetupCharge.MarkupPct, ref ioPct, ref ioPctAmt, oAppObject.DataAccess);
+					pctCalculated = PricingShared.CheckMarginPctRange(oQuote.ClientID, oQuote.TwoStepCompanyID, (float)pkCustomSetupCharge.MarkupPct, out ioPct, out ioPctAmt, oAppObject.DataAccess);
 
 					Pricing.SetMarginPreferences(oQuote, pkCustomSetupCharge, ioAmt, ioAmtPct, ioPct, ioPctAmt, pctCalculated, amtCalculated, preferenceList);
 
@@ -4880,7 +4875,7 @@ namespace WeltaRia.ProgrammingPoints
 			{
 				string message = string.Empty;
 				// Only enhanced criteria are checked; without them every password is valid.
-				isValid = CommonLibrary.HelperClasses.PasswordRequirementHelper.ValidateStandardPasswordRequirements(param.PasswordToValidate, ref message);
+				isValid = CommonLibrary.HelperClasses.PasswordRequirementHelper.ValidateStandardPasswordRequirements(param.PasswordToValidate, out message);
 
 				if (!isValid)
 				{

@@ -4,12 +4,9 @@ using System.Drawing;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.ProgrammingPoints;
-using ZALDETIA.CommonLibrary.WorkflowInfo;
 using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CustomUIFramework;
-using ZALDETIA.CommonLibrary.SerialNumbering;
 using ApplicationQuery.Broker;
 
 using IDA = ZALDETIA.IDataAccess;

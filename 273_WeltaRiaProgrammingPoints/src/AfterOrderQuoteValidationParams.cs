@@ -1,7 +1,6 @@
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.CommonLibrary.Customer;
 
 namespace WeltaRia.ProgrammingPoints
 {

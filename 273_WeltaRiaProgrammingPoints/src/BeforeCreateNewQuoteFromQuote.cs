@@ -3,7 +3,6 @@ using System.Collections;
 
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.ProgrammingPoints;
 using ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.ProgrammingPoints

@@ -1,4 +1,3 @@
-using ZALDETIA.ApplicationObject.ProgrammingPointsFramework;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary.Quotation;
 

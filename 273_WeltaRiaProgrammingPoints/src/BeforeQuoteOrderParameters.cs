@@ -1,6 +1,5 @@
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.ProgrammingPoints;
 using ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.ProgrammingPoints

@@ -3,7 +3,6 @@ using System.Drawing;
 
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.ProgrammingPoints;
 using ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.ProgrammingPoints

@@ -1,5 +1,6 @@
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary.Quotation;
+using ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.ProgrammingPoints
 {

@@ -1,7 +1,6 @@
 using System.Collections.Generic;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.ProgrammingPoints;
 using ZALDETIA.ApplicationObject;
 
 namespace WeltaRia.ProgrammingPoints

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.ProgrammingPoints;
 using ZALDETIA.ApplicationObject;
 
 namespace WeltaRia.ProgrammingPoints

@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.ProgrammingPoints;
 
 namespace WeltaRia.ProgrammingPoints
 {

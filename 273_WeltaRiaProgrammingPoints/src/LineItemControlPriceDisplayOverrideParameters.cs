@@ -1,6 +1,5 @@
 using System;
 
-using ZALDETIA.ProgrammingPoints;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary.Quotation;

@@ -191,7 +191,7 @@ namespace WeltaRia.ProgrammingPoints
                     // Only the configurator whose ID matches this line counts, and the order of
                     // the branches decides which rule applies to it.
                     if (cs.ConfiguratorID == ConfiguratorID
-                        && cs.ConfiguratorType == ConfiguratorTypes.Default)
+                        && cs.ConfiguratorType == (int)ConfiguratorTypes.Default)
                     {
                         if (AProgrammingPoints.NewCentralizedProductFilterRuleVersionForBrand(AppObject, lim, Quote.ClientID))
                         {
@@ -219,7 +219,7 @@ namespace WeltaRia.ProgrammingPoints
                     // line to not update.  This extra check basically forces an update at any of these locations if the PKVersionNumber on
                     // the line itemmaster and for the ConfiguratorType isn't the same.
                     else if (cs.ConfiguratorID == ConfiguratorID
-                            && cs.ConfiguratorType == ConfiguratorTypes.APT4QuoteLine)
+                            && cs.ConfiguratorType == (int)ConfiguratorTypes.APT4QuoteLine)
                     {
                         switch (Location)
                         {

@@ -1,7 +1,6 @@
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.ProgrammingPoints;
 
 namespace WeltaRia.ProgrammingPoints
 {

@@ -1,5 +1,4 @@
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.ProgrammingPoints;
 using System.Drawing;
 
 namespace WeltaRia.ProgrammingPoints

@@ -1,4 +1,3 @@
-using ZALDETIA.ProgrammingPoints;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;

@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 
-using ZALDETIA.ProgrammingPoints;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;

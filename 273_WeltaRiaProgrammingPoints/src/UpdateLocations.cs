@@ -12,6 +12,7 @@ namespace WeltaRia.ProgrammingPoints
         Order = 4,
         LoadQuote = 5,
         UpdateDP = 6,
-        LoadTouchQuoteForWindows = 7
+        LoadTouchQuoteForWindows = 7,
+        Unknown = 8
     }
 }

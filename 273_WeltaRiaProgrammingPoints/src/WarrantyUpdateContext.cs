@@ -7,6 +7,7 @@ namespace WeltaRia.ProgrammingPoints
         /// </summary>
         Standard,
         ForServiceQuote,
-        ForParentOfServiceQuote
+        ForParentOfServiceQuote,
+        ForQuote = Standard
     }
 }
