@@ -29,8 +29,19 @@ CREATE TABLE LineItemMaster (
     HashCodeLineItemNumbers TEXT
 );
 CREATE TABLE Users (
-    UserID GUID PRIMARY KEY NOT NULL, GroupID GUID, UserName TEXT, UserNameEnc TEXT, UserPasswordEnc TEXT, SecurityXML TEXT
+    UserID GUID PRIMARY KEY NOT NULL, GroupID GUID, UserName TEXT, UserNameEnc TEXT, UserPasswordEnc TEXT, SecurityXML TEXT,
+    UserPassword TEXT, UserValidationEnc TEXT, Salt BLOB, HashedPassword BLOB, SecurityLevel INT, Manufacturer INT,
+    QuoteHeaderConfig TEXT, Projects TEXT, UserLastUpdated DATETIME, LastServerLogin DATETIME, PasswordExpirationDate DATETIME,
+    MinMarkupPct REAL, MaxMarkupPct REAL, MinMarkupAmt REAL, MaxMarkupAmt REAL, TwoStepMarkupAmt REAL, TwoStepMarkupPct REAL,
+    TwoStep BIT, MarkupDisplayType INT, SalesRepID GUID, WindowStoreDefaultID INT, BusinessSegmentDefaultID INT,
+    ClientDefaultID GUID, ContactID GUID, RemoteSQLServerID INT, UserContext INT, ManufacturerRestrictedClients INT,
+    Email TEXT, FullName TEXT, CellPhone TEXT, Custom6 TEXT, IntegrationID TEXT, CacheDataOptions TEXT, PerformanceProfile TEXT,
+    CompanyName TEXT, CompanyAddress1 TEXT, CompanyAddress2 TEXT, CompanyAddress3 TEXT, CompanyCity TEXT, CompanyState TEXT,
+    CompanyZip TEXT, CompanyPhone TEXT, CompanyFax TEXT, CompanyEmail TEXT
 );
+CREATE TABLE MachineID (MID GUID, HasMachineCheckFile BIT, LastTimeStamp TEXT);
+CREATE TABLE UsersToSalesRep (UserID GUID NOT NULL, SalesRepID GUID NOT NULL, PRIMARY KEY (UserID, SalesRepID));
+CREATE TABLE UsersToBrands (UserID GUID NOT NULL, BrandID INT NOT NULL, PRIMARY KEY (UserID, BrandID));
 CREATE TABLE Groups (GroupID GUID PRIMARY KEY NOT NULL, GroupName TEXT, GroupSecurityXML TEXT);
 CREATE TABLE Clients (
     ClientID GUID PRIMARY KEY NOT NULL, ClientName TEXT, IntegrationID TEXT, Status INT, ClientSecurityXML TEXT

@@ -817,9 +817,10 @@ namespace ZALDETIA.LocalDataAccess {
                 checkFile.Create();
             }
 
-            // The Hidden attribute is added on every call, whether or not the file already
-            // existed.
-            checkFile.Attributes = checkFile.Attributes | FileAttributes.Hidden;
+            // On Windows the Hidden attribute is added on every call, whether or not the file already
+            // existed; Mono refuses the attribute on other systems, where a leading dot hides files.
+            if (Path.DirectorySeparatorChar == '\\')
+                checkFile.Attributes = checkFile.Attributes | FileAttributes.Hidden;
         }
 
         public void SetMID(Guid newMID) {

@@ -41,6 +41,13 @@ namespace ZALDETIA.CommonLibrary
             }
         }
 
+        /// <summary>Scales the columns' widths by the factor a form's scaling applies to its controls.</summary>
+        public static void ScaleListViewColumns(System.Windows.Forms.ListView.ColumnHeaderCollection columns, System.Drawing.SizeF factor)
+        {
+            foreach (System.Windows.Forms.ColumnHeader column in columns)
+                column.Width = (int)Math.Round(column.Width * factor.Width);
+        }
+
         /// <summary>The layouts the touch screens ask the on-screen keyboard for.</summary>
         public enum TouchKeyboardLayout { Default, Full, Numeric, AlphaNumeric, AlphaExtended, USEnglish }
 

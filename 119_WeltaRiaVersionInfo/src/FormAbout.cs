@@ -107,7 +107,7 @@ namespace WeltaRia.VersionInfo
                     if (m_bIsManufacturer || cs.AssemblyName.ToUpper() != CUSTOM_LINE_ITEM_DLL.ToUpper())
                     {
                         ListViewItem item = new ListViewItem(cs.ConfiguratorName);
-                        if (cs.ConfiguratorType == ConfiguratorTypes.CatalogPricing)
+                        if (cs.ConfiguratorType == (int)ConfiguratorTypes.CatalogPricing)
                         {
                             // Catalog pricing shows the latest version from the version list, not
                             // the struct's own PKVersion; 1 when the list has no entry.

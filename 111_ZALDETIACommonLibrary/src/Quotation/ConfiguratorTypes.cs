@@ -79,6 +79,7 @@ namespace ZALDETIA.CommonLibrary
         APT4QuoteLine = 66,
         Default = WindowAndDoor,
         PaardPlus = WindowAndDoor,
-        Contractor = ManualLineForContractor
+        Contractor = ManualLineForContractor,
+        CatalogPricing = Catalog
     }
 }

@@ -94,6 +94,10 @@ namespace ZALDETIA.CommonLibrary.TerminalServer
 		/// </summary>
 		private static bool IsTerminalSession_Private()
 		{
+			// Only Windows has terminal server sessions (and the kernel32 and user32 calls below).
+			if (Environment.OSVersion.Platform != PlatformID.Win32NT)
+				return false;
+
 			#region Extended C# deals with the unmanaged world in the following code
 
 			OSVERSIONINFOEX osVersionInfo = new OSVERSIONINFOEX();

@@ -635,7 +635,7 @@ namespace ZALDETIA.Authenticate
                 DiscountCodeList oDiscountCodeData = new DiscountCodeList();
                 TrainingAreaList oTrainingAreaData = new TrainingAreaList();
 
-                WeltaRia.WebCommon.ReportAssociations oReportAssociations = new WeltaRia.WebCommon.ReportAssociations();
+                ZALDETIA.CommonLibrary.ReportAssociations oReportAssociations = new ZALDETIA.CommonLibrary.ReportAssociations();
                 List<AccessoryManagementInformation> oAccessoryManagementList = new List<AccessoryManagementInformation>();
                 string sClientsToReportsXml = string.Empty;
                 
@@ -835,7 +835,7 @@ namespace ZALDETIA.Authenticate
                 if (!bSyncError)
                 {
                     LogUserSyncMessage("Syncing AllUsers and updating LastServer login time");
-                    List<clsUser> usersList = oRDASQL.GetAllUsersForSync();
+                    List<clsUser> usersList = new List<clsUser>(oRDASQL.GetAllUsersForSync());
                     // When AddUser returns false the user is skipped and its last server login
                     // time is not updated.
                     foreach (clsUser user in usersList)
@@ -889,7 +889,7 @@ namespace ZALDETIA.Authenticate
             DateTime[] preferencesLastUpdated = null, globalChangesLastUpdated = null, globalChangesSeriesLastUpdated = null;
             int[] preferencesLCIDs = null, globalChangesLCIDs = null;
 
-            oRDASQL.GetPreferencesGlobalChangesTranslation(ref g, ref preferences, ref globalChanges, ref globalChangesSeries, ref preferencesLastUpdated, ref globalChangesLastUpdated, ref globalChangesSeriesLastUpdated, ref preferencesLCIDs, ref globalChangesLCIDs);
+            oRDASQL.GetPreferencesGlobalChangesTranslation(out g, out preferences, out globalChanges, out globalChangesSeries, out preferencesLastUpdated, out globalChangesLastUpdated, out globalChangesSeriesLastUpdated, out preferencesLCIDs, out globalChangesLCIDs);
             Boolean HasData;
             for (int i = 0; i < g.Length; i++)
             {
@@ -1931,7 +1931,7 @@ namespace ZALDETIA.Authenticate
 
             if (!skipClientSync)
             {
-				if (!localSynchronizationBusinessLogic.SyncClients(ref m_sErrorMessage, ref clientsList, vendor, ref lastClientSyncDate, ref lastClientSyncDates))
+				if (!localSynchronizationBusinessLogic.SyncClients(ref m_sErrorMessage, ref clientsList, vendor, ref lastClientSyncDate, out lastClientSyncDates))
                 {
                     IsClientGood = true;
                     if (!string.IsNullOrEmpty(m_sErrorMessage))
@@ -2290,7 +2290,7 @@ namespace ZALDETIA.Authenticate
 			// this value is only comparable when produced the same way.
 			int _CenterpointDbPathHashCodeString = oDA.CenterpointDatabasePathHashCodeString.GetHashCode();
 
-			if(oRC.DoAuthenticateMachineID(localMID, mInfo.MachineName, _CenterpointDbPathHashCodeString, ref RetGuid, callback) == ReturnCodes.Success)
+			if(oRC.DoAuthenticateMachineID(localMID, mInfo.MachineName, _CenterpointDbPathHashCodeString, out RetGuid, callback) == ReturnCodes.Success)
 			{
 				if(localMID != RetGuid)
 				{
