@@ -114,8 +114,10 @@ namespace WeltaRia.WebCommon
 		AOK = Success, INCOMPATIBLE_VERSION = IncompatibleVersion,
 		RecordsInDataSetAndAppended = 43,
 		NoMessageOfTheDay = 44,
+		EmailNotFound = 45,
 		Communications = NetworkProblems, WarnUserPasswordNearExpiration = SuccessButPasswordAboutToExpire,
-		DataOutOfDate = DataConcurrencyError, UpdateFailed = Failure, Updated = Success, DATA_SAVED = Success
+		DataOutOfDate = DataConcurrencyError, UpdateFailed = Failure, Updated = Success, DATA_SAVED = Success,
+		Successful = Success, RemoteServerError = ServerError, InvalidUser = UserNotFound
 	}
 
     /// <summary>

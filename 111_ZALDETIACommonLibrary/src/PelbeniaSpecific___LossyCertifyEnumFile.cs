@@ -341,7 +341,12 @@ namespace ZALDETIA.CommonLibrary
 		PaddingEnd,
 		CustomControl,
 		CustomControlExpander,
-		SKUIdentifier
+		SKUIdentifier,
+		MfrPrice,
+		MfrExtPrice,
+		CtrPrice,
+		CtrExtPrice,
+		SplitterWidth = Splitter
 	}
 
 	public enum LineItemDisplayGridTypes
@@ -413,7 +418,8 @@ namespace ZALDETIA.CommonLibrary
 	{
 		Empty,
 		TBD,
-		Price
+		Price,
+		LockPrice
 	}
 
 	public enum LineItemViews
@@ -485,7 +491,16 @@ namespace ZALDETIA.CommonLibrary
 		ForcedLocalLogin,
 		IncompatibleVersion,
 		LocalDatabaseCorrupt,
-		None = 18
+		None = 18,
+		Cancel, Retry, MirrorConnectFailure, FailNoLogin, FailUpdateRequired, SuccessForceSync,
+		FailInvalidUsernameForActivation, FailAccountLocked, FailDuplicate, Register_Send_Email,
+		FailActivateUser, FailPasswordCreation, ProceedWithFailedServerLogin, FailDisjoint,
+		// Names the splash screen sets or reads for the states above (same values).
+		Pass = LoginPass, Success = LoginPass, Fail = LoginFail, FailInvalidLogin = LoginFail,
+		AlreadyLoggedInFail = AlreadyLoggedIn, LastLoginTooOldFail = LastLoginTooOld, ServerTimeOut = ServerTimeSyncIssue,
+		NeverLoggedInFail = NeverLoggedIn, ValidateClientInvalidClientFail = NoClients, ValidateClientRemoteServerFail = NetworkProblems,
+		ForceToLocal = ForcedLocalLogin, FailDid_Not_Pass_Version_Check = IncompatibleVersion,
+		FailDatabaseCorrupt = LocalDatabaseCorrupt, SERIALIZEDFILE_CORRUPTION = LocalDatabaseCorrupt, UserExit = Cancel
 	}
 
 	public enum MOTDSupportedApplications

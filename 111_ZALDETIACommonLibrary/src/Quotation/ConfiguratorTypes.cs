@@ -77,6 +77,7 @@ namespace ZALDETIA.CommonLibrary
         ProductFilter = 64,
         AssessmentTakeoffConfigurator = 65,
         APT4QuoteLine = 66,
+        SystemLogin = 67,
         Default = WindowAndDoor,
         PaardPlus = WindowAndDoor,
         Contractor = ManualLineForContractor,

@@ -320,7 +320,7 @@ namespace WeltaRia.SplashScreen
                 oUser.Reset(false);
 
                 if (m_RDA == null)
-                    m_RDA = new RemoteDataAccess.RemoteDataAccess(appConfig, oUser);
+                    m_RDA = new ZALDETIA.RemoteDataAccess.RemoteDataAccess(appConfig, oUser);
 
                 DisplayProgress(threadedDialog, oD1, SplashResources.Strings.StatusPreparingAuthModule);
 
@@ -532,7 +532,7 @@ namespace WeltaRia.SplashScreen
                     {
                         bool showMessageInternal = false;
                         bool success = false;
-                        FENMEROApplicationVersions.CheckApplicationVersion(wtApps, m_oAppObject.ApplicationVersions, oUser.Manufacturer, out success, out showMessageInternal, out showMessage);
+                        FENMEROApplicationVersions.CheckApplicationVersion(wtApps, m_oAppObject.ApplicationVersions, oUser.Manufacturer, ref success, ref showMessageInternal, ref showMessage);
                     }
 
                     //ensure that it is forced if needed..
@@ -548,13 +548,13 @@ namespace WeltaRia.SplashScreen
                     // A remote unit-config access is cleared before being replaced, and a local
                     // one is always installed for dealers of AdvancedPackage. Manufacturers lose
                     // any local access, so a remote one can be set later.
-                    if (clsLineItemMaster.UnitConfigurationDataAccess is RemoteUnitConfigurationDataAccess || clsLineItemMaster.UnitConfigurationDataAccess is RemotedUnitConfigurationDataAccess)
+                    if (clsLineItemMaster.UnitConfigurationDataAccess is FENMERO.UnitConfigurationDataAccess.RemoteUnitConfigurationDataAccess || clsLineItemMaster.UnitConfigurationDataAccess is FENMERO.UnitConfigurationDataAccess.RemotedUnitConfigurationDataAccess)
                         clsLineItemMaster.UnitConfigurationDataAccess = null;
 
                     //ensure that we are using the local data access!
-                    clsLineItemMaster.UnitConfigurationDataAccess = new LocalUnitConfigurationDataAccess(new LocalUnitConfigurationDataAccessConfiguration(appConfig.LocalCenterPointDatabase, appConfig.EnablePOFunctionality));
+                    clsLineItemMaster.UnitConfigurationDataAccess = new FENMERO.UnitConfigurationDataAccess.LocalUnitConfigurationDataAccess(new LocalUnitConfigurationDataAccessConfiguration(appConfig.LocalCenterPointDatabase, appConfig.EnablePOFunctionality));
                 }
-                else if (oUser.Manufacturer && clsLineItemMaster.UnitConfigurationDataAccess is LocalUnitConfigurationDataAccess)
+                else if (oUser.Manufacturer && clsLineItemMaster.UnitConfigurationDataAccess is FENMERO.UnitConfigurationDataAccess.LocalUnitConfigurationDataAccess)
                     clsLineItemMaster.UnitConfigurationDataAccess = null;
 
                 bool bSyncPerformed = false;

@@ -249,7 +249,7 @@ namespace WeltaRia.SplashScreen {
             if (m_RDA == null) {
                 // The constructor that takes a config passes a null RDA, so one is created here
                 // from the config and user.
-                m_RDA = new RemoteDataAccess.RemoteDataAccess(appConfig, oUser);
+                m_RDA = new ZALDETIA.RemoteDataAccess.RemoteDataAccess(appConfig, oUser);
             }
 
             /* 
@@ -741,7 +741,7 @@ namespace WeltaRia.SplashScreen {
             if(e.Button == MouseButtons.Right) {
                 // The click position is relative to the picture box and is shifted by its offset,
                 // because the menu is shown relative to the form.
-                Point oClick = new Point(e.X + oCtrl.Left, e.Y + oCtrl.Top);
+                System.Drawing.Point oClick = new System.Drawing.Point(e.X + oCtrl.Left, e.Y + oCtrl.Top);
                 contextMenu1.Show(this, oClick);
             }
         }
@@ -788,7 +788,7 @@ namespace WeltaRia.SplashScreen {
                         ReturnCodes eRetVal = ReturnCodes.RemoteServerError;
                         if(m_RDA != null)
                         {
-                            ZALDETIAThreadBox5 threadDlg = new ZALDETIAThreadBox5(SplashResources.Strings.CheckingServerConn, SplashResources.Strings.ServerConnection);
+                            ZALDETIAThreadBox2 threadDlg = new ZALDETIAThreadBox2(SplashResources.Strings.CheckingServerConn, SplashResources.Strings.ServerConnection);
                             // The connection check runs off the UI thread, and its result comes
                             // back only through the dialog's DialogResult.
                             System.Threading.ThreadPool.QueueUserWorkItem(new System.Threading.WaitCallback(this.CheckNetworkConnection), threadDlg);
@@ -826,7 +826,7 @@ namespace WeltaRia.SplashScreen {
         /// <param name="oThreadedDialog"></param>
         private void CheckNetworkConnection(object oThreadedDialog)
         {
-            ZALDETIAThreadBox5 oDialog = oThreadedDialog as ZALDETIAThreadBox5;
+            ZALDETIAThreadBox2 oDialog = oThreadedDialog as ZALDETIAThreadBox2;
 
             if (m_RDA.HaveServerConnection(appConfig.SecureService))
             {

@@ -26,5 +26,8 @@ namespace ZALDETIA.Authenticate
 		/// Local mode chosen on a machine that has never connected to the server.
 		/// </summary>
 		NoSessionBasedLogin = 13,
+		NoDatabase, UsernameAvailable, AccountLocked, Duplicate, RegisterSendEmail, FailActivateUser,
+		FailPasswordCreation, FailPreLoginCriteria, Disjoint,
+		InvalidLogin = BadUserNameOrPassword,
 	}
 }
