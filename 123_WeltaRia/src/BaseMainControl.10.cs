@@ -5,27 +5,18 @@ using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
 
-using ZALDETIA.ZALDETIAQuoteHeader;
-using ZALDETIA.BaseQuoteHeader.WebCommon;
-using ZALDETIA.BaseQuoteHeaderWebService;
 using ZALDETIA.BaseQuoteHeaderCustomControl;
-using ZALDETIA.CommReports;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.CenterpointUI;
-using ZALDETIA.CustomerSettingsInterface;
 using ZALDETIA.GeneralUI;
 using WeltaRia.Data;
-using WeltaRia.Functions;
-using WeltaRia.LocalDataAccess;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.WebCommon;
-using WeltaRia.WebClient.LocalDataAccess;
 using ZALDETIA.QuoteDataControl;
 using ZALDETIACalendarControl;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.IRemoteDataAccess;
 
 namespace WeltaRia
 {

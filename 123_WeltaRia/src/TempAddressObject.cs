@@ -1,38 +1,13 @@
 using System.Windows.Forms;
 using System.Data.OleDb;
 
-using ZALDETIA.UserObject;
-using ZALDETIA.LanguageConstants;
 
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.Services;
-using ZALDETIA.Services.Data;
-using ZALDETIA.DataServicesDataAccess;
-using ZALDETIA.FactoryHelpers;
-using ZALDETIA.BarCode;
-using ZALDETIA.ZALDETIAFramework;
-using ZALDETIA.DataTableHelperObjects;
-using ZALDETIA.QuoteDataObjects;
-using ZALDETIA.ChoiceObject;
-using ZALDETIA.MessageBroker;
-using ZALDETIA.GeneralUI.Controls;
-using ZALDETIA.Services.Interface;
-using ZALDETIA.ParadigmObjects;
-using ZALDETIA.ParadigmDataAccess;
 
-using ZALDETIA.ContainerFactory;
-using ZALDETIA.ContainerExControls;
-using ZALDETIA.WindowsFactoryImplementation;
 
 using ZALDETIA.ApplicationPrefs;
 
-using ZALDETIA.DataExControls;
-using ZALDETIA.DataViewerServices;
-using ZALDETIA.Framework.RestClient;
-using ZALDETIA.CenterpointapiService.Models;
-using ZALDETIA.Common.Models.Quantitative;
 
-using ZALDETIA.PartSearchObjects;
 namespace WeltaRia
 {
     /// <summary>

@@ -11,14 +11,10 @@ using System.Windows.Forms;
 
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.EventsHandling;
 using DorroTo.ZALDETIACalendarControl;
 using ZALDETIA.HelperClasses;
-using ZALDETIA.IBaseQuoteHeaderCustomControl;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.IQuoteDataControl;
 using ZALDETIA.IASIQuoteHeader;
-using WeltaRia.BaseQuoteHeaderResources;
 using ZALDETIA.User;
 
 namespace WeltaRia

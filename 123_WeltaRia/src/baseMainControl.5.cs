@@ -8,7 +8,6 @@ using System.Linq;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.DataAccess;
 using ZALDETIA.UpdatePK;
 using DorroTo.ZALDETIACalendarControl;
 using ZALDETIA.IASIQuoteHeader;

@@ -1,11 +1,7 @@
 using System;
 using System.Windows.Forms;
-using ZALDETIA.BaseHeaderFieldConfig;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.QuoteDataHelper;
-using ZALDETIA.UI.GeneralUI;
-using ZALDETIA.UI;
 using AProgrammingPoints.BaseHeaderControlInterface.Core;
 using ZALDETIA.ApplicationConfiguration;
 using EventHelper = AProgrammingPoints.BaseHeaderControlInterface.Core.EventHelper; // We do this because we have InfoParadigmPlus somewhere else...

@@ -13,7 +13,6 @@ using WeltaRia.ProgrammingPoints;
 using System.Globalization;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.BaseQuoteHeaderCustomControl;
-using ZALDETIA.CommonLibrary.Structures;
 
 namespace WeltaRia
 {

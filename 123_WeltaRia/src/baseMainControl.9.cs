@@ -7,12 +7,10 @@ using System.Windows.Forms;
 using System.Xml;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.ContactEntities;
 using ZALDETIA.CommonLibrary.Preferences;
 using DorroTo;
 using DorroTo.ZALDETIACalendarControl;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.IQuoteDataControl;
 using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia;
 using WeltaRia.ProgrammingPoints;

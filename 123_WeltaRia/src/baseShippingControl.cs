@@ -12,7 +12,6 @@ using System.ComponentModel;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.HelperClasses;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.WebServicesCommon;
 using ZALDETIA.ApplicationObject;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.CommonLibrary.Quotation;

@@ -17,7 +17,7 @@ using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.DealerVendor;
 using DorroTo.RenderControl;
 using DorroTo.RenderControl.Primes;
-using DorroTo.RenderControl.Primes.DrawRegion;
+using static DorroTo.RenderControl.Primes.DrawRegion;
 using WeltaRia.ProgrammingPoints;
 using Image = System.Windows.Controls.Image;
 

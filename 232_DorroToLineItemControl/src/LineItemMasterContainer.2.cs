@@ -5,15 +5,7 @@ using System.ComponentModel;
 using System.Drawing.Drawing2D;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.ProductLibrary;
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.CustomUIFramework;
-using WeltaRia.Security;
-using WeltaRia.LookupTables;
-using ZALDETIA.InventoryLibrary;
-using ZALDETIA.Quotation;
-using ZALDETIA.Quotation.Payments;
-using WeltaRia.CustomUIFramework.Forms;
 using System.Windows.Media;
 using DorroTo.LineItemControl.CustomUI;
 

@@ -13,7 +13,6 @@ using WeltaRia.ProgrammingPoints;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.Preferences;
-using WeltaRia.Shared;
 
 namespace DorroTo.LineItemControl
 {

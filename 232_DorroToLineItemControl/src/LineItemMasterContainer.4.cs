@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
 using WeltaRia;
-using WeltaRia.LanguageResources;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.ApplicationObject;

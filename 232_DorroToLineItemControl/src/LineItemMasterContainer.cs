@@ -18,10 +18,6 @@ namespace DorroTo.LineItemControl
 	// ReSharper disable InconsistentNaming
 	public partial class LineItemMasterContainer : UserControl
 	{
-		public delegate void OnLineItemViewChanged(object cSender, LineItemEventArgs e);
-		public delegate void OnUpdatePricing(object sender, OnUpdatePricingArgs eventArgs);
-		public delegate void VendorPricingGlobalChangesRequest(object sender, VendorPricingGlobalChangesRequestEventArgs e);
-		public delegate void OnDisplayQuote(object sender, OnDisplayQuoteArgs e);
 
         #region private fields
         public event EventHandler TotalPriceDirty;
@@ -57,14 +53,6 @@ namespace DorroTo.LineItemControl
         private BackgroundWorker m_oSubTotalsWorker = new BackgroundWorker();
         private QuotePricingTotals m_oQuoteSubTotals = new QuotePricingTotals();
         SizeF m_sFactor;
-		private Splitter m_sptHorizontal;
-		private Panel m_pnlSummary;
-		private Panel m_pnlSummary1;
-		private Panel m_pnlSummary1Fill;
-		private Panel m_pnlSummary2;
-		private Panel m_pnlSummary2Fill;
-		private Panel m_pnlSummary3;
-		private Panel m_pnlSummary3Fill;
 		private bool bLoadingPrices;
 		/// <summary>
 		/// A value of -1 means no extended subtotal quantity has been computed yet; real quantities
@@ -76,7 +64,6 @@ namespace DorroTo.LineItemControl
         /// not reapplied when the lines have merely been deselected.
         /// </summary>
         private bool m_bRunPricingOnSelectionChange = true;              //To avoid running Apply Pricing with saved set EVEN THOUGH all line items maybe unselected
-		private Panel m_pnlSummary4;
 		private double m_dTotalLabor;
 		private double m_dTotalFreight;
 		private double m_dTotalSalesTax;
@@ -124,148 +111,10 @@ namespace DorroTo.LineItemControl
         private bool m_bUseCustomerListPriceCodes;
         private LineItemMasterContainerSettings m_oSettings;
         private clsQuotation m_oQuote;
-		private Label lblTotalListPrice;
-		private Label lblTotalManufacturerPrice;
-		private Label lblTotalDlrSH;
-		private Label lblTotalDlrTax;
-		private Label lblTotalDlrMiscl;
-		private TextBox txtTotalListPrice;
-		private TextBox txtTotalManufacturerPrice;
-		private TextBox txtTotalDlrSH;
-		private TextBox txtTotalDlrMiscl;
-        private Button btnTotalDealerPrice;
-        private Button btnTotalCustomerPrice;
-        private Button btnCashDeposit;
-        private Button btnCalculateCost;
         private string m_sImagesDir;
 		private Image m_imageX, m_imageEye;
-		private GroupBox gbxDealer;
-		private Panel panelMain;
-		private TextBox txtTotalDlrH;
-		private TextBox txtTotalDlrTax1;
-		private TextBox txtTotalDlrTax2;
-		private Label lblTotalDlrHanding;
-		private Label lblTotalDlrTax2;
-		private Label lblSubTotalCustomerPrice;
-		private Label lblSubTotalDealerPrice;
-		private TextBox txtSubTotalCustomerPrice;
-		private TextBox txtSubTotalDealerPrice;
-		private Label lblTotalDealerPrice;
-		private TextBox txtTotalDealerPrice;
-		private TextBox txtTotalCustomerPrice;
-		private Label lblTotalCustomerPrice;
-		private Panel panelLineItemHost;
-		private Panel panelTopButtons;
-		private RadioButton radioButtonPurchaseView;
-		private RadioButton radioButtonQuoteView;
 		private Control lineItemControlPOControl;
 		private IPOControl lineItemControlPOInterface;
-		private Panel panelQuoteMessages;
-		private Label lblQuoteMessageWarning;
-		private Panel pnlTotalFreight;
-		private Panel pnlTotalMisc;
-		private Panel pnlTotalHandling;
-		private Panel panel5;
-		private Panel panel4;
-		private GroupBox gbxSurtax;
-		private TextBox textBoxSurtaxLimit;
-		private Label lblSurtaxLimit;
-		private TextBox textBoxSurtaxAmt;
-		private Label lblSurtaxAmt;
-		private GroupBox gbxPaymentInfo;
-		private Label lblBalanceDue;
-		private TextBox txtBalanceDue;
-		private Label lblTotalPayments;
-		private TextBox txtTotalPayments;
-		private TextBox txtTotalPricePayments;
-		private Label lblTotalPricePayments;
-		private Button btnPayments;
-		private GroupBox gbxTotalPrice;
-		private Panel pnlTotalPrice;
-		private Panel pnlTotalDealerPrice;
-		private Panel pnlSubTotalDealerPrice;
-		private Panel pnlTotalCustomerPrice;
-		private Panel pnlSubTotalCustomerPrice;
-		private Panel pnlCalculateCost;
-		private Panel pnlCashDeposit;
-		private Panel pnlExpander;
-		private ImageList imageListHidePricing;
-		private GroupBox gbxCustomer;
-		private Panel pnlCustomerTotalTax;
-		private Label lblTotalSalesTax;
-		private TextBox txtTotalSalesTax;
-		private Panel pnlCustomerTotalLabor;
-		private Label lblTotalLabor;
-		private TextBox txtTotalLabor;
-		private Panel pnlCustomerTotalFreight;
-		private TextBox txtTotalFreight;
-		private Label lblTotalFreight;
-        private WPFLineItemControl wpfLineItemControl1;
-        private ContextMenuStrip contextMenuStripLineItemPriceOptions;
-        private ToolStripMenuItem hideManufacturerPriceToolStripMenuItem;
-        private ToolStripMenuItem hideDealerPriceToolStripMenuItem;
-        private ToolStripMenuItem hideCustomerPriceToolStripMenuItem;
-        private ToolStripMenuItem hideListPriceToolStripMenuItem;
-        private Panel panelTogglePricing;
-        private Button btnHidePricingSummary;
-        private Panel panelLineItemView;
-        private Panel panelLineItemPriceOptions;
-        private Button buttonLineItemPriceOptions;
-        private Panel panelLineItemChildren;
-        private Button buttonLineItemChildren;
-        private Button buttonLineItemView;
-        private ToolTip toolTipLineItemControl;
-        private Panel pnlTotalGuestPrice;
-        private Label lblTotalGuestPrice;
-        private TextBox txtTotalGuestPrice;
-        private Panel panelDealerQuoteDiscounts;
-        private TextBox textBoxDealerQuoteDiscounts;
-        private Label labelDealerQuoteDiscounts;
-        private Panel panelCustomerQuoteDiscounts;
-        private TextBox textBoxCustomerQuoteDiscounts;
-        private Label labelCustomerQuoteDiscounts;
-        private Button buttonDealerQuoteDiscounts;
-        private Button buttonCustomerQuoteDiscounts;
-        private Panel panelExtraLineItemData;
-        private Button buttonHideCustomControls;
-        private Panel pnlCustomButton;
-        private Button btnCustom;
-        private Panel pnlCustomRegion;
-        private Panel pnlSubTotals;
-        private GroupBox gbSubtotalsTotals;
-        private Panel pnlSubSubTotalDealerPrice;
-        private TextBox txtSubSubTotalDealerPrice;
-        private Label lblSubSubTotalDealerPrice;
-        private Panel pnlSubSubTotalCustomerPrice;
-        private TextBox txtSubSubTotalCustomerPrice;
-        private Label lblSubSubTotalCustomerPrice;
-        private Panel pnlSubTotalPrice;
-        private Label lblSubTotalListPrice;
-        private TextBox txtSubTotalManufacturerPrice;
-        private TextBox textBox7;
-        private GroupBox gbSelectedQtys;
-        private Panel pnlExtendedSubQty;
-        private Label lblSelectedSubQtyName;
-        private TextBox txtSubQty;
-        private Panel pnlExtendedSelectedOfTotal;
-        private TextBox txtSubQtyOfTotalQty;
-        private Label lblSelectedSubQtyOfTotalName;
-        private GroupBox gbCustomerSubTotals;
-        private Panel pnlCustomerSubTotalTax;
-        private Label lblCustSubTotalSalesTax;
-        private TextBox txtTotalTaxSubCust;
-        private Panel pnlCustomerSubTotalLabor;
-        private Label lblCustSubTotalLabor;
-        private TextBox txtTotalLaborSubCust;
-        private Panel pnlCustomerSubTotalFreight;
-        private TextBox txtTotalFreightSubCust;
-        private Label lblSubCustTotalFreight;
-        private Label lblAttributePricingWarning;
-        private Label lblPromotionalDiscountAmount;
-        private TextBox txtPromotionalDiscountAmount;
-        private Panel pnlPricingWorksheet;
-        private PricingWorksheetControl pricingWorksheetControl;
-        private PictureBox pcxShowHideTotalDlrPrice;
 
         #endregion
         #region Constructor
@@ -375,7 +224,6 @@ namespace DorroTo.LineItemControl
 			}
 		}
 
-        public double TotalCustomerListPrice { get; set; }
 
         #endregion
         #region Dispose controls

@@ -2,6 +2,7 @@ using System;
 using System.Windows.Forms;
 using WeltaRia;
 using System.Drawing;
+using Rectangle = System.Drawing.Rectangle;
 using ZALDETIA.CommonLibrary;
 
 

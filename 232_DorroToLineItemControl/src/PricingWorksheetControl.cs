@@ -8,7 +8,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.ProgrammingPoints;
-using DorroTo.LineItemControl.Properties;
 using ZALDETIA.User;
 using ZALDETIA.ApplicationObject;
 

@@ -4,6 +4,7 @@ namespace DorroTo.RenderControl.Primes {
     /// </summary>
     public enum WindowFillOptions {
         LinearGradient,
-        DoubleLinearGradient
+        DoubleLinearGradient,
+        None
     }
 }
