@@ -197,37 +197,10 @@ namespace ZALDETIA.User
         /// </summary>
         private bool ValidateSecurity(string sAction, int VendorID, bool defaultValue)
         {
-            var defaultReturn = defaultValue;
-            if (m_alSecurityXML.ContainsKey(VendorID) && !string.IsNullOrEmpty(sAction))
-            {
-                m_alSecurityXML.TryGetValue(VendorID, out var xmlDoc);
-                XmlNode dRoot = xmlDoc.DocumentElement;
-                if (dRoot != null)
-                {
-                    // The stored documents were lowercased when they were loaded, so the action
-                    // must be lowercased too or mixed-case names would never match. sAction is
-                    // used as an XPath relative to the root element.
-                    XmlNode securityEntry = dRoot.SelectSingleNode(sAction.ToLower());
-                    if (securityEntry != null)
-                    {
-                        XmlAttribute Value = securityEntry.Attributes["value"];
-                        if (Value != null)
-                        {
-                            // These comparisons are exact. Attribute values were lowercased on
-                            // load, so "True" in the source XML arrives here as "true".
-                            if (Value.Value.Equals("true") || Value.Value.Equals("1") || Value.Value.Equals("3"))
-                            {
-                                defaultReturn = true;
-                            }
-                            else
-                            {
-                                defaultReturn = false;
-                            }
-                        }
-                    }
-                }
-            }
-            return defaultReturn;
+            // The stored documents (values included) were lowercased when they were loaded; the parser
+            // lowercases the action, which it reads as an XPath relative to the root element.
+            m_alSecurityXML.TryGetValue(VendorID, out var xmlDoc);
+            return UserSecurityParser.ValidateSecurity(xmlDoc, sAction, defaultValue);
         }
 		/// <summary>
 		/// Overrides the ToString method and returns the username. This instance is set from the Users form.
