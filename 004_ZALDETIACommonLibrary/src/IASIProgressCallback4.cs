@@ -7,6 +7,7 @@ namespace ZALDETIA.CommonLibrary
         object Invoke(System.Delegate method);
         object Invoke(System.Delegate method, params object[] args);
         bool Canceled { get; }
+        bool UICreated { get; }
         void AbortWorkWithOptionalMessage(string Message);
         void InitializeByDelegateOnly();
         void TerminateByDelegateOnly();

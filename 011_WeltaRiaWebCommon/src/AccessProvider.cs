@@ -20,7 +20,8 @@ namespace WeltaRia.WebCommon
 		Upgrader = 8,
         CacheManager = 9,
         B5 = 10, PAR = 11, PM3 = 12, ADT = 13, AdvancedPackage = 14, StandardPackage = 15, WHIT = 16, PKVendor = 17, VendorManager = 18,
-        Calnovio = CalnoVio
+        Calnovio = CalnoVio,
+        Centerpoint = CenterPoint
 	}
 
     public static class ConfiguratorConstants
@@ -117,7 +118,20 @@ namespace WeltaRia.WebCommon
 		EmailNotFound = 45,
 		Communications = NetworkProblems, WarnUserPasswordNearExpiration = SuccessButPasswordAboutToExpire,
 		DataOutOfDate = DataConcurrencyError, UpdateFailed = Failure, Updated = Success, DATA_SAVED = Success,
-		Successful = Success, RemoteServerError = ServerError, InvalidUser = UserNotFound
+		Successful = Success, RemoteServerError = ServerError, InvalidUser = UserNotFound,
+		NEW_MESSAGES = Success,
+		eSuccess = Success, eFailure = Failure, eProcessingFailure = 46, eVoiceAuthorizationError = 47, eTransactionNotFoundProcessRefund = 48,
+        QuoteNewerLineItemMastersMissing = 49, MissingLineItemMasterInfo = 50, BusinessLogicFailed = 51, SaveMergeRequiredReturnShortMessage = 52,
+        rdarcOK = Success,
+        rdarcFail = Failure,
+        rdarcCancel = Canceled,
+        rdarcQuoteNewerLineItemMastersMissing = QuoteNewerLineItemMastersMissing,
+        ERR_GENERAL = Failure,
+        ERR_CANCELED = Canceled,
+        ERR_MISSING_LINEITEM_MASTER_INFO = MissingLineItemMasterInfo,
+        UserCanceled = Canceled,
+        DataMissing = DataNotFoundInDatabase,
+        ErrorInServerOperation = ServerError
 	}
 
     /// <summary>
@@ -280,7 +294,9 @@ namespace WeltaRia.WebCommon
         ServiceOrder,
         Returns,
         TemplateOption,
-        Projects
+        Projects,
+        ROVendorQuotes,
+        ChangeOrders
     }
 
     public enum TwoStepCompanyMarkupTypes

@@ -20,6 +20,7 @@ namespace WeltaRia.Data
     {
         None = 0x00,
         BackendName = 0x01,
+        Off = None,
     }
 
     /// <summary>

@@ -450,6 +450,7 @@ namespace DorroTo.PropControl
         SubCategory,
         DropDownCheckBox,
         Unknown,
+        StringType = EditText, TextBox = EditText,
     }
     public enum PropDataType
     {

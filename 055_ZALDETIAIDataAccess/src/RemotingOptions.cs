@@ -61,7 +61,8 @@ namespace ZALDETIA.IDataAccess
         UserPricingPreferences = 1,
         // the names the local data access uses for the same conversions
         ContactID_QuotesTable = AddContactIDToQuotesTable,
-        UserPricingPreferenceConversion = UserPricingPreferences
+        UserPricingPreferenceConversion = UserPricingPreferences,
+        clsQuotationExpirationDate = 2
     }
 
     #region Locking Enums

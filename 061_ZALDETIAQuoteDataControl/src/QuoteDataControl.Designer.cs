@@ -4,9 +4,7 @@ using System.Drawing;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.IRemoteDataAccess;
 using ZALDETIA.User;
-using ZALDETIA.WebServices.Common;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary;
 

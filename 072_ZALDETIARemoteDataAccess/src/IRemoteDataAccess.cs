@@ -30,6 +30,8 @@ namespace ZALDETIA.RemoteDataAccess
         ReturnCodes AuthenticateUser(IASIProgressCallback2 progress , string AuthenticationKey);
         ReturnCodes AuthenticateUser(IASIProgressCallback2 progress , string AuthenticationKey, AuthApplications Appl);
         ReturnCodes CheckProcessQueue(List<Guid> QuotesToCheck, out List<Guid> QuotesInQueue);
+        ReturnCodes DoAdvanceSearchBinary2(ZALDETIA.CommonLibrary.AdvancedSearch.FieldCollection searchFieldCollection, Guid userID, bool searchArchive, out byte[] binarySearchResults, WeltaRia.WebCommon.QuoteSearchContext searchContext);
+        ReturnCodes GetUsersCorrespondingTo(Guid UserID, bool Manufacturer, out WeltaRia.WebCommon.UserDataMgtList Users);
         bool CheckUserAccessToResourceSchedules(Guid UserID);
         event OnChunkCountHandler ChunkCount;
         event OnChunkDisableCancelHandler ChunkDisableCancel;

@@ -59,6 +59,22 @@ namespace WeltaRia
             return eStopType;
         }
 
+        /// <summary>Inserts before the first dimension of a greater Order (as QuestionGroupList does); one already held under the same ID is skipped.</summary>
+        public void InsertInOrder(Dimension obj)
+        {
+            if (this[obj.DimensionID] != null)
+                return;
+            for (int i = 0; i < Count; i++)
+            {
+                if (this[i].Order > obj.Order)
+                {
+                    Insert(i, obj);
+                    return;
+                }
+            }
+            Add(obj);
+        }
+
         /// <summary>Adds their dimensions not held here; one held under the same ID gets their answers merged in.</summary>
         public void Merge(DimensionList them)
         {

@@ -83,7 +83,8 @@ namespace WeltaRia
         Left,
         Right,
         Up,
-        Down
+        Down,
+        None = NotSpecified
     }
 
     /// <summary>

@@ -228,7 +228,7 @@ namespace WeltaRia.TalbeNor
 
 			//Ensuring that some upgrades have been ran.
 			bool hasProcessedUpgrade = false;
-			bool hasRanContactsConversion = this.m_oAppObject.AppConfig.DeleteContactsForDeleteLocalQuotesThread && m_oAppObject.LocalDataAccess.HasConversionRun(IDataAccess.LocalConversion.clsQuotationExpirationDate, ref hasProcessedUpgrade);
+			bool hasRanContactsConversion = this.m_oAppObject.AppConfig.DeleteContactsForDeleteLocalQuotesThread && m_oAppObject.LocalDataAccess.HasConversionRun(ZALDETIA.IDataAccess.LocalConversion.clsQuotationExpirationDate, out hasProcessedUpgrade);
 			// Main thread loop
 			while (m_bKill == false)
 			{
@@ -341,7 +341,7 @@ namespace WeltaRia.TalbeNor
 										{
 											// Verify with server that quotes are not in process queue
 											List<Guid> alInProcess = new List<Guid>();
-											if (this.m_oAppObject.RemoteDataAccess.CheckProcessQueue(quotesToDelete, ref alInProcess) == ReturnCodes.SUCCESS)
+											if (this.m_oAppObject.RemoteDataAccess.CheckProcessQueue(quotesToDelete, out alInProcess) == ReturnCodes.SUCCESS)
 											{
 												//Unlock the quotes in process
 												this.m_oAppObject.LocalDataAccess.UnlockQuotes(alInProcess, this.m_gLockID);
@@ -424,7 +424,7 @@ namespace WeltaRia.TalbeNor
 
 						//Get the quote cache directory
 						DataCacheOptions oCacheOption = m_oAppObject.User.CacheOptions;
-						if (oCacheOption.QuoteCacheEnabled && ZALDETIA.CommonLibrary.FileSystemHelper.FullDirectoryPathExists(oCacheOption.CacheDirectory + SAVE_FOLDER))
+						if (oCacheOption.QuoteCacheEnabled && ZALDETIA.CommonLibrary.UI.FileSystemHelper.FullDirectoryPathExists(oCacheOption.CacheDirectory + SAVE_FOLDER))
 						{	//Get the quote cache directory information
 							DirectoryInfo oQCInfo = new DirectoryInfo(oCacheOption.CacheDirectory + SAVE_FOLDER);
 

@@ -217,7 +217,7 @@ namespace WeltaRia.TalbeNor
                 {
                     // The shared collectors are taken and cleared in one call, so each batch is
                     // merged exactly once. Either result may be null when nothing was recorded.
-                    m_oAppObject.GetAndClearPerformanceDataObjects(ref oPPData, ref oCPData);
+                    m_oAppObject.GetAndClearPerformanceDataObjects(out oPPData, out oCPData);
                     bool bPPData = (oPPData != null);
                     bool bCPData = (oCPData != null);
                     if (bPPData || bCPData)

@@ -6,8 +6,6 @@ using System.Timers;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Network;
-using ZALDETIA.CommonLibrary.Product;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.LocalDataAccess;
@@ -38,7 +36,7 @@ namespace WeltaRia.TalbeNor
         private int CheckForMessagesMilliseconds { get; set; }
         private string AppPath { get; set; }
         private IMessagesDataAccess oDA;
-        private IDataAccess.IDataAccess oCDA;
+        private ZALDETIA.IDataAccess.IDataAccess oCDA;
         private clsApplicationObject oAppObject;
         private LogUtility oLU = null;
         private bool m_bBatchMessageMode;
@@ -70,7 +68,7 @@ namespace WeltaRia.TalbeNor
         /// <summary>
         /// Constructor 
         /// </summary>
-        public ProcessMessageThread(int CheckForMessagesMilliseconds, IMessagesDataAccess DA, IDataAccess.IDataAccess CDA, clsApplicationObject AppObject, string AppPath)
+        public ProcessMessageThread(int CheckForMessagesMilliseconds, IMessagesDataAccess DA, ZALDETIA.IDataAccess.IDataAccess CDA, clsApplicationObject AppObject, string AppPath)
         {
             this.CheckForMessagesMilliseconds = CheckForMessagesMilliseconds;
             oAppObject = AppObject;
@@ -221,7 +219,7 @@ namespace WeltaRia.TalbeNor
             // below.
             m_lOpenQuotes = new List<clsQuotation>();
             Guid UserID = oAppObject.User.UserID;
-            string MachineID = oAppObject.User.MachineID;
+            string MachineID = oAppObject.User.MachineID.ToString();
             oLU = new LogUtility(AppPath, "MessagesPMT.log");
             WriteMessage("Run Process Message Thread Cycle");
             DaltaRix.RemoteDataAccess oMRDA = new DaltaRix.RemoteDataAccess(oAppObject.AppConfig, oAppObject.User);

@@ -5,8 +5,6 @@ using System.Timers;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Network;
-using ZALDETIA.CommonLibrary.Product;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.LocalDataAccess;
@@ -62,7 +60,7 @@ namespace WeltaRia.TalbeNor
         private int CheckForMessagesMilliseconds { get; set; }
         private string AppPath { get; set; }
 
-        public CommonLibrary.IContactSyncable ContactSyncObject { get; set; }
+        public ZALDETIA.CommonLibrary.IContactSyncable ContactSyncObject { get; set; }
         #endregion
 
         #region Public Methods
@@ -516,7 +514,7 @@ namespace WeltaRia.TalbeNor
                 string strError = string.Empty;
                 if (m_oAppObject.NetworkIsAvailable)
                 {
-                    IDataAccess.UploadQuoteErrorLoggingInfo uqeli = new UploadQuoteErrorLoggingInfo();
+                    ZALDETIA.IDataAccess.UploadQuoteErrorLoggingInfo uqeli = new UploadQuoteErrorLoggingInfo();
                     // The errored-quote list is read from the local store and sent whole each
                     // time; only a send with an empty error string sets the success flag.
                     uqeli.QuoteInfo = this.m_oAppObject.LocalDataAccess.GetErroredQuotes();
@@ -527,7 +525,7 @@ namespace WeltaRia.TalbeNor
                     uqeli.ApplicationVersion = versionInfo;
 
                     WriteMessage(string.Format("Found {0} quote errors to upload.", uqeli.QuoteInfo.Count));
-                    foreach (CommonLibrary.NameValue.NameGuidValue noval in uqeli.QuoteInfo)
+                    foreach (ZALDETIA.CommonLibrary.NameValue.NameGuidValue noval in uqeli.QuoteInfo)
                     {
                         WriteMessage(string.Format("\t{0}:{1}", noval.ID, noval.Name));
                     }
@@ -585,7 +583,7 @@ namespace WeltaRia.TalbeNor
                 //still open can't process
                 return false;
             }
-            RemoteDataAccess.RemoteDataAccess oRDA = new RemoteDataAccess.RemoteDataAccess(this.m_oAppConfig, this.m_oUser);
+            ZALDETIA.RemoteDataAccess.RemoteDataAccess oRDA = new ZALDETIA.RemoteDataAccess.RemoteDataAccess(this.m_oAppConfig, this.m_oUser);
             UploadQuoteToServerShared usAsync = new UploadQuoteToServerShared(
                 this.m_oAppObject.LocalDataAccess, this.m_oAppObject.ThreadDataAccess, oRDA, this.m_oUser, this.BeforeQuoteUpload, this.AfterQuoteUpload
                 );

@@ -42,7 +42,11 @@ CREATE TABLE Users (
 CREATE TABLE MachineID (MID GUID, HasMachineCheckFile BIT, LastTimeStamp TEXT);
 CREATE TABLE UsersToSalesRep (UserID GUID NOT NULL, SalesRepID GUID NOT NULL, PRIMARY KEY (UserID, SalesRepID));
 CREATE TABLE UsersToBrands (UserID GUID NOT NULL, BrandID INT NOT NULL, PRIMARY KEY (UserID, BrandID));
-CREATE TABLE Groups (GroupID GUID PRIMARY KEY NOT NULL, GroupName TEXT, GroupSecurityXML TEXT);
+CREATE TABLE Groups (GroupID GUID PRIMARY KEY NOT NULL, GroupName TEXT, GroupSecurityXML TEXT, GroupSecurityLevel INT);
+CREATE TABLE UsersToTwoStepCompanies (
+    UserID GUID NOT NULL, TwoStepCompanyID GUID NOT NULL, IsDefault BIT, TwoStepMarkupAmt REAL, TwoStepMarkupPct REAL,
+    PRIMARY KEY (UserID, TwoStepCompanyID)
+);
 CREATE TABLE Clients (
     ClientID GUID PRIMARY KEY NOT NULL, ClientName TEXT, IntegrationID TEXT, Status INT, ClientSecurityXML TEXT
 );

@@ -1,11 +1,7 @@
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonUI.Stackable;
-using ZALDETIA.CommonLibrary.Database;
 using System.Linq.Expressions;
-using ZALDETIA.CommonLibrary.ExtensionMethods;
 using System.Collections.Generic;
 using System.Linq;
-using ZALDETIA.CommonLibrary.Documents;
 
 namespace ZALDETIA.TrackingShared {
     public static class ExtensionMethods {

@@ -4,7 +4,6 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
-using ZALDETIA.TrackingSharedClassLibrary;
 using ZALDETIA.TrackingShared.Properties;
 
 namespace ZALDETIA.TrackingShared

@@ -4,7 +4,6 @@ using System.Windows.Forms;
 
 using ZALDETIA.CommonLibrary;
 
-using ZALDETIA.TrackingSharedClassLibrary;
 
 namespace ZALDETIA.TrackingShared
 {

@@ -7,7 +7,6 @@ using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Scheduling;
 
-using ZALDETIA.TrackingSharedClassLibrary;
 
 namespace ZALDETIA.TrackingShared
 {

@@ -8,16 +8,9 @@ using System.Linq;
 
 using ZALDETIA.Errorhandler;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Configurator;
-using ZALDETIA.TrackingSharedClassLibrary;using System.Collections;
+using System.Collections;
 using ZALDETIA.User;
-using ZALDETIA.CommonLibrary.Reporting;
-using ZALDETIA.ApplicationObject.UserObject.PrinterCharacteristics;
-using ZALDETIA.Scheduler.Configuration;
-using ZALDETIA.ActiveReportsWrapper;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.ControlLibrary.ReportViewer;
-using ZALDETIA.CommonUI;
 
 namespace ZALDETIA.TrackingShared
 {

@@ -1,6 +1,5 @@
 using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.Errorhandler;
-using ZALDETIA.TrackingSharedClassLibrary;
 using ZALDETIA.User;
 using System;
 using System.Collections;
@@ -263,7 +262,7 @@ namespace ZALDETIA.TrackingShared
 		/// <summary>
 		/// Update the completion date for all work orders.
 		/// </summary>
-		public void UpdateCompletionDate(List<int> workOrderIDs, DateTime completionDate, SqlConnection oFENMEROConnection, DateTime? dtOriginalDate)
+		public void UpdateCompletionDate(List<int> workOrderIDs, DateTime completionDate, SqlConnection oFENMEROConnection, DateTime? dtOriginalDate = null)
 		{
 			// An empty list does nothing. No transaction is opened and no history is written.
 			if(workOrderIDs.Count == 0)

@@ -9,13 +9,9 @@ using System.Xml.Xsl;
 using System.Windows.Forms;
 
 using ZALDETIA.Errorhandler;
-using Scheduler.DataAccess;
-using FENMERODataBase;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.User;
-using ZALDETIA.CommonLibrary.ExtensionMethods;
-using ZALDETIA.CommonLibrary.Database;
 
 namespace ZALDETIA.TrackingShared {
     public partial class TrackingDataAccess {

@@ -1,6 +1,5 @@
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.Scheduling.Configuration;
 using ZALDETIA.User;
 using System;
 using System.Collections;
@@ -13,13 +12,10 @@ using System.Text;
 using System.Windows.Forms;
 using ZALDETIA.Errorhandler;
 using System.Web;
-using Scheduler.Logger;
-using Scheduler.Logger.Configuration;
-using ZALDETIA.Scheduler.Configuration;
 
 namespace ZALDETIA.TrackingShared
 {
-    public class TrackingDataAccess
+    public partial class TrackingDataAccess
     {
         #region DataMembers
 
@@ -304,7 +300,7 @@ namespace ZALDETIA.TrackingShared
             }
             if (oAssmSeqSchedule.AssemblySequence.Assembly == null)
             {
-                oAssmSeqSchedule.AssemblySequence.Assembly = new CommonLibrary.Scheduling.Assembly();
+                oAssmSeqSchedule.AssemblySequence.Assembly = new Assembly();
             }
             if (oAssmSeqSchedule.Schedule == null)
             {
@@ -564,7 +560,7 @@ namespace ZALDETIA.TrackingShared
             {
                 string strMissingComp = string.Empty;
 
-                oMultiList = MultilevelBom.GetMultilevelBillOfMaterialsForLine(strXmlBOM, ref strMissingComp);
+                oMultiList = MultilevelBom.GetMultilevelBillOfMaterialsForLine(strXmlBOM, out strMissingComp);
 
                 // Collects the codes of parts that have no description, walking every common
                 // assembly and every window assembly.

@@ -5,7 +5,6 @@ using System.Windows.Forms;
 using System.IO;
 using System.Collections.Generic;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.WorkOrderTracking;
 using ZALDETIA.CommonLibrary.Scheduling;
 
 namespace ZALDETIA.TrackingShared

@@ -10,7 +10,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.TrackingShared.Properties;
-using ZALDETIA.TrackingSharedClassLibrary;
 using TrackingSharedResources;
 
 namespace ZALDETIA.TrackingShared

@@ -8,5 +8,9 @@ namespace ZALDETIA.CommonLibrary
         HTML = 2,
         UI = 3,
         WebBrowser = 4,
+        Version2 = ActiveReportsTwo,
+        Version9 = ActiveReportsNine,
+        RPX = ActiveReportsTwo,
+        Rpx = ActiveReportsTwo,
     }
 }

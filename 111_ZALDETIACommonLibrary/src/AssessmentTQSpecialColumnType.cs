@@ -3,6 +3,7 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum AssessmentTQSpecialColumnType
     {
-        Dimensions = 0
+        Dimensions = 0,
+        None
     }
 }

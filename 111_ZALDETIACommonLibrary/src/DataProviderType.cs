@@ -35,6 +35,7 @@ namespace ZALDETIA.CommonLibrary
         SQLCE40 = SQLCE,
         Sdf = SQLCE,
         SqlCe35 = SQLCE,
-        ProviderType_SQLite = SQLite
+        ProviderType_SQLite = SQLite,
+        SqlClient = SqlServer
     }
 }

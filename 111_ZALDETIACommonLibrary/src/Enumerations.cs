@@ -136,6 +136,7 @@ namespace ZALDETIA.CommonLibrary
         MaxDaysFromToday = 8,
         InvalidAssemblyStartDates = 9,
         ShippingCalendarGrid = 10,
+        LeadTimeBranchMfgDaysRegion = 11,
     }
 
     /// <summary>
@@ -213,6 +214,7 @@ namespace ZALDETIA.CommonLibrary
         Integrated,
         Error,
         Success = Processed,
+        eComplete = Processed,
     }
 
     /// <summary>

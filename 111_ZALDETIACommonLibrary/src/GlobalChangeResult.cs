@@ -21,6 +21,8 @@ namespace ZALDETIA.CommonLibrary
         QuestionWasLocked,
         SearchOptionNotAvailable,
         UnexpectedErrorInGlobalChanges,
-        UnexpectedErrorWhenApplyingGlobalChange
+        UnexpectedErrorWhenApplyingGlobalChange,
+        Success,
+        NotChanged
     }
 }

@@ -9,5 +9,7 @@ namespace ZALDETIA.CommonLibrary
         string Definition { get; set; }
         string RecordSetPattern { get; set; }
         int ViewID { get; set; }
+        ActiveReportLayoutType LayoutType { get; }
+        System.Collections.Generic.List<ScriptReference> ScriptReferences { get; }
     }
 }

@@ -222,7 +222,8 @@ namespace ZALDETIA.CommonLibrary
 		SpecialStock3 = 118,
 		SpecialStock4 = 119,
 		SpecialStock5 = 120,
-		MirrorImage = 121
+		MirrorImage = 121,
+		undefined = None
 	}
 
 	public enum InsuranceChargeType
@@ -375,7 +376,8 @@ namespace ZALDETIA.CommonLibrary
 	public enum LineItemLockType
 	{
 		NotLocked,
-		Return
+		Return,
+		ReceivedForReturn
 	}
 
 	public enum LineItemMasterHashCodeTypes
@@ -1074,7 +1076,8 @@ namespace ZALDETIA.CommonLibrary
 		MRUEviction = 0x20,
 		ClassAddedToCache = 0x40,
 		Assembly = AssemblyLoading,
-		MRU = MRUPreLoad
+		MRU = MRUPreLoad,
+		MRULoading = MRUPreLoad
 	}
 
 	public enum PKConversionErrorLevels
@@ -1126,7 +1129,27 @@ namespace ZALDETIA.CommonLibrary
 		Wrapping = Wrap,
 		AVSAPKLibrary = PKLibrary,
 		PKLIBRARY = PKLibrary,
-		RaptorDB = AttributeDB
+		RaptorDB = AttributeDB,
+		LocalDB,
+		GenericAPIDLL_PSWindows,
+		GridPattern = GrillePattern,
+		GridApplication = GrilleApp,
+		GrillEngine = GrilleEngine,
+		WindowDLL = Window,
+		Windows = Window,
+		WindowsetDLL = Windowset,
+		Windowsets = Windowset,
+		WindowGroupDLL = WindowGroup,
+		GrilleAppDLL = GrilleApp,
+		GrillePatternDLL = GrillePattern,
+		ParametricDLL = Parametric,
+		Parametrics = Parametric,
+		WrappingDLL = Wrap,
+		CommonDLL = Common,
+		GrilleEngineDLL = GrilleEngine,
+		PKLibraryDLL = PKLibrary,
+		LibraryDLL = Library,
+		CommonClass = Common
 	}
 
 	/// <summary>
@@ -1636,7 +1659,10 @@ namespace ZALDETIA.CommonLibrary
 	{
 		General,
 		Shipping,
-		Billing
+		Billing,
+		JobInformation,
+		ShippingTab = Shipping,
+		BillingTab = Billing
 	}
 
 	public enum QuoteSpecialOrderApprovalChanges
@@ -1867,7 +1893,8 @@ namespace ZALDETIA.CommonLibrary
 	{
 		Receive,
 		Affirm,
-		Adjust
+		Adjust,
+		UpdateReceivedInfo
 	}
 
 	public enum RoundingTypes

@@ -8,6 +8,13 @@ namespace ZALDETIA.CommonLibrary
 {
     public static class SQLHelper
     {
+        /// <summary>The value of one keyword of a connection string (e.g. "database"); empty when it has none.</summary>
+        public static string GetConnectionStringField(string connectionString, string keyword)
+        {
+            var builder = new System.Data.Common.DbConnectionStringBuilder { ConnectionString = connectionString };
+            return builder.TryGetValue(keyword, out object value) ? Convert.ToString(value) : string.Empty;
+        }
+
         /// <summary>The earliest value a SQL Server smalldatetime holds; the code uses it for "no date".</summary>
         public static DateTime GetMinSmallDateTime()
         {

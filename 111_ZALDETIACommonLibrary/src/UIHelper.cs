@@ -48,6 +48,13 @@ namespace ZALDETIA.CommonLibrary
                 column.Width = (int)Math.Round(column.Width * factor.Width);
         }
 
+        /// <summary>Scales the grid's column widths by the factor a form's scaling applies to its controls.</summary>
+        public static void ScaleDataGridView(System.Windows.Forms.DataGridView grid, System.Drawing.SizeF factor)
+        {
+            foreach (System.Windows.Forms.DataGridViewColumn column in grid.Columns)
+                column.Width = (int)Math.Round(column.Width * factor.Width);
+        }
+
         /// <summary>The layouts the touch screens ask the on-screen keyboard for.</summary>
         public enum TouchKeyboardLayout { Default, Full, Numeric, AlphaNumeric, AlphaExtended, USEnglish }
 

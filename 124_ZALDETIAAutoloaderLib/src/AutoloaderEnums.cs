@@ -319,7 +319,10 @@ namespace ZALDETIA.AutoloaderLib
 		/// </summary>
 		Unspecified = 0,
 		CenterPoint = 1,
-		TouchQuoteForWindows = 2
+		TouchQuoteForWindows = 2,
+		// Names the main program uses for the values above.
+		NotSpecified = Unspecified,
+		TouchQuote = TouchQuoteForWindows
 	}
 
 	public enum IPCStatus

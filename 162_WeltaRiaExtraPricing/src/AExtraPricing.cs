@@ -41,6 +41,8 @@ namespace WeltaRia.ExtraPricing
         public abstract void LineItemDeleted(System.Guid LineItemMasterID);
         public abstract void LineItemQtyChanged(System.Guid LineItemMasterID);
         public abstract void QuoteCopy(clsQuotation NewQuote);
+        public abstract QuoteHeaderErrorList Errors { get; }
+        public abstract bool ValidateSubmit();
 
         private clsQuotation oQuote;
         public clsQuotation Quote

@@ -5,10 +5,10 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.Security;
 using WeltaRia.ProgrammingPoints;
-using NameValue = ZALDETIA.CommonLibrary.NameValue;
 
 namespace WeltaRia.ExtraPricing
 {
+	using NameValue = ZALDETIA.CommonLibrary.NameValue;
 	public class QuoteBasedPricing : WeltaRia.ExtraPricing.AExtraPricing
 	{
 		// The 3.0 programming point is not used for this

@@ -7,7 +7,6 @@ using System.Drawing;
 using MindFusion.Scheduling;
 using MindFusion.Scheduling.WinForms;
 using MindFusion.Scheduling.Reporting;
-using MindFusion.Common;
 using ZALDETIA.ApplicationConfiguration;
 using ResourceSchedulingClassLibrary;
 

@@ -20,13 +20,15 @@ namespace WeltaRia
         Standard,
         System, Mirroring, Unknown, Individual, Default, None, BACKEND,
         Custom,
+        Application, Conflicting, XML, PartNumberGlobalChange,
         AppliedStandard = Standard,
         DefaultConfiguratorPreference = Preferences,
         OrderUpdate = GlobalChanges,
         SpecSource = BACKEND,
         LayoutEngine = Default,
         LeftHand = Default,
-        Either = User
+        Either = User,
+        NA = None
     }
 
     public enum AssemblyTypes
@@ -104,7 +106,10 @@ namespace WeltaRia
         CheckWindowQuestions,
         Default,
         SetToValue,
-        AutoScale
+        AutoScale,
+        Confirmation, UseLockingProperty,
+        AlwaysLocked = Locked,
+        AlwaysUnLocked = Unlocked
     }
 
     public enum CommonLogicValues
@@ -117,7 +122,10 @@ namespace WeltaRia
         Auto,
         Manual,
         CalculatedNonEditable,
-        Relevant = AlwaysDisplay
+        SometimesVisible, CommonIfPossible, VisibleInBothCommonOnly, ClearAlwaysVisible, ClearSometimesVisible, ExistenceOnly,
+        Relevant = AlwaysDisplay,
+        AlwaysVisible = AlwaysDisplay,
+        NeverVisible = NeverDisplay
     }
 
     public enum CompiledPKDLLTypes
@@ -273,6 +281,8 @@ namespace WeltaRia
     {
         GrilleType,
         GrillePattern,
+        Apps = GrilleType,
+        Patterns = GrillePattern,
     }
     
     internal interface IAnswerGridCell
@@ -514,6 +524,7 @@ namespace WeltaRia
         SpecialShapeCornerMullFractional,
         horzmisc,
         sill,
+        Both,
         MT_CallHeight = CalloutHeight,
         MT_CallWidth = CalloutWidth
     }
@@ -617,7 +628,10 @@ namespace WeltaRia
         StainedGlass = 5,
         Solar,
         Intelligent,
-        PKManaged
+        PKManaged,
+        SingleFrame,
+        StandardStack = StandardStacking,
+        SidebySide = AddSideBySide
     }
 
     public enum NomenclatureRoles
@@ -931,6 +945,7 @@ namespace WeltaRia
         FreeText = 2,
         MultiChoiceText = 3,
         Separator,
+        Combo_Edit, Combo_NoEdit, TextBox, RadioButton, List, Remark, SingleChoice, Continuous, Discrete, Integer, String,
         Numeric = FreeNumeric,
         WholeNumeric = MultiChoiceNumeric,
         MultipleChoice = MultiChoiceText,
@@ -938,7 +953,9 @@ namespace WeltaRia
         PercentageQuestion = FreeNumeric,
         ValueQuestion = MultiChoiceNumeric,
         RepeaterQuestion = MultiChoiceText,
-        BooleanQuestion = FreeText
+        BooleanQuestion = FreeText,
+        estFreeNumeric = FreeNumeric,
+        estFreeString = FreeText
     }
 
     public enum QuickCodeTypes
@@ -1073,7 +1090,8 @@ namespace WeltaRia
         Panel = 15,
         Insert = 16,
         Normal, None,
-        SubUnit
+        SubUnit,
+        Unknown = NotSpecified
     }
 
     /// <summary>
@@ -1083,7 +1101,8 @@ namespace WeltaRia
     {
         None = 0,
         Main = 1,
-        Mulled = 2
+        Mulled = 2,
+        Unknown = None
     }
 
     /// <summary>

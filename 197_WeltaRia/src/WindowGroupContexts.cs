@@ -25,7 +25,8 @@ namespace WeltaRia
         /// <summary>
         /// Edit
         /// </summary>
-        Edit
+        Edit,
+        Quoting
     }
     #endregion
 }

@@ -16,6 +16,7 @@ using Microsoft.CSharp;
 using ZALDETIA.CommonLibrary;
 using PKCommonLibrary = ZALDETIA.CommonLibrary;
 using TraceTool;
+using ApplicationConfiguration = ZALDETIA.ApplicationConfiguration;
 
 namespace WeltaRia
 {
@@ -191,6 +192,14 @@ namespace WeltaRia
         /// </summary>
         public object GeneratePKCache(List<PKCommonLibrary.PKDLLTypes> lstPKCacheExclusion, ZALDETIA.CommonLibrary.Brands.BrandList brandsToCache, ApplicationConfiguration.clsApplicationConfiguration appConfig, object MRUInformation, bool allowLimitedCache)
         {
+            bool limited = allowLimitedCache && appConfig != null;
+            return GeneratePKCache(lstPKCacheExclusion, brandsToCache, limited ? appConfig.PKCacheWindowLimit : 0, limited ? appConfig.PKCacheGrilleAppLimit : 0,
+                limited ? appConfig.PKCacheGrillePatternLimit : 0, limited ? appConfig.PKCachePKLibraryLimit : 0, MRUInformation, limited);
+        }
+
+        /// <summary>The same cache with the limits given (the class factory's form).</summary>
+        public PKDataCache GeneratePKCache(List<PKCommonLibrary.PKDLLTypes> lstPKCacheExclusion, ZALDETIA.CommonLibrary.Brands.BrandList brandsToCache, int windowLimit, int grilleAppLimit, int grillePatternLimit, int pkLibraryLimit, object MRUInformation, bool allowLimitedCache)
+        {
             string origBrandFolder = m_sBrandFolder;
             int origBrandID = m_iCurrentBrandID;
             
@@ -199,12 +208,12 @@ namespace WeltaRia
             // Limits are copied only for a limited cache. Otherwise they keep PKDataCache's
             // defaults, and a limit of 0 makes GeneratePKCacheForBrand load every DLL of that
             // type.
-            if (allowLimitedCache && appConfig != null)
+            if (allowLimitedCache)
             {
-                pkdataCache.WindowLimit = appConfig.PKCacheWindowLimit;
-                pkdataCache.GrilleAppLimit = appConfig.PKCacheGrilleAppLimit;
-                pkdataCache.GrillePatternLimit = appConfig.PKCacheGrillePatternLimit;
-                pkdataCache.PKLibraryLimit = appConfig.PKCachePKLibraryLimit;
+                pkdataCache.WindowLimit = windowLimit;
+                pkdataCache.GrilleAppLimit = grilleAppLimit;
+                pkdataCache.GrillePatternLimit = grillePatternLimit;
+                pkdataCache.PKLibraryLimit = pkLibraryLimit;
             }
 
             // Each brand is stored under its BrandID. With no brand list, a single entry is stored

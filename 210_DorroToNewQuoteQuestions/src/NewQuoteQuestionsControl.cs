@@ -376,13 +376,13 @@ namespace DorroTo.NewQuoteQuestions
             // DateTime.MinValue stands for "no date". The None button lets the user return to it.
             oDatePicker.Value = DateTime.MinValue;
 
-            // If both settings are present, PreventPreviousDate wins.
-            if (Question.ControlSettings.Contains(NewQuoteQuestionControlSettings.PreventPreviousDate))
+            // If both settings are present, FutureOnly wins.
+            if (Question.ControlSettings.Contains(NewQuoteQuestionControlSettings.FutureOnly))
             {
                 oDatePicker.ExcludedDays.MinDate = DateTime.Today.AddDays(1);
                 oDatePicker.ExcludedDays.MaxDate = DateTime.MaxValue;
             }
-            else if (Question.ControlSettings.Contains(NewQuoteQuestionControlSettings.PreventFutureDate))
+            else if (Question.ControlSettings.Contains(NewQuoteQuestionControlSettings.PastOnly))
             {
                 oDatePicker.ExcludedDays.MinDate = DateTime.MinValue;
                 oDatePicker.ExcludedDays.MaxDate = DateTime.Today.AddDays(-1);
@@ -396,7 +396,7 @@ namespace DorroTo.NewQuoteQuestions
                     // picker stays at MinValue.
                     DateTime dtDefault = Convert.ToDateTime(Question.DefaultAnswer);
                     // A default outside ExcludedDays.MinDate..MaxDate is ignored. For example,
-                    // with PreventPreviousDate a default of today or earlier is dropped.
+                    // with FutureOnly a default of today or earlier is dropped.
                     if (dtDefault >= oDatePicker.ExcludedDays.MinDate && dtDefault <= oDatePicker.ExcludedDays.MaxDate)
                             oDatePicker.Value = Convert.ToDateTime(Question.DefaultAnswer);
                 }

@@ -389,13 +389,13 @@ namespace DorroTo.NewQuoteQuestions
             oDatePicker.EnableNoneButton(true);
             oDatePicker.Value = DateTime.MinValue;
 
-            // If both settings are present, PreventPreviousDate wins.
-            if (quoteQuestion.ControlSettings.Contains(NewQuoteQuestionControlSettings.PreventPreviousDate))
+            // If both settings are present, FutureOnly wins.
+            if (quoteQuestion.ControlSettings.Contains(NewQuoteQuestionControlSettings.FutureOnly))
             {
                 oDatePicker.ExcludedDays.MinDate = DateTime.Today.AddDays(1);
                 oDatePicker.ExcludedDays.MaxDate = DateTime.MaxValue;
             }
-            else if (quoteQuestion.ControlSettings.Contains(NewQuoteQuestionControlSettings.PreventFutureDate))
+            else if (quoteQuestion.ControlSettings.Contains(NewQuoteQuestionControlSettings.PastOnly))
             {
                 oDatePicker.ExcludedDays.MinDate = DateTime.MinValue;
                 oDatePicker.ExcludedDays.MaxDate = DateTime.Today.AddDays(-1);
@@ -407,7 +407,7 @@ namespace DorroTo.NewQuoteQuestions
                 {
                     DateTime dtDefault = Convert.ToDateTime(quoteQuestion.DefaultAnswer);
                     // A default outside ExcludedDays.MinDate..MaxDate is ignored. With
-                    // PreventFutureDate, a default of today or later is dropped.
+                    // PastOnly, a default of today or later is dropped.
                     if (dtDefault >= oDatePicker.ExcludedDays.MinDate && dtDefault <= oDatePicker.ExcludedDays.MaxDate)
                         oDatePicker.Value = Convert.ToDateTime(quoteQuestion.DefaultAnswer);
                 }

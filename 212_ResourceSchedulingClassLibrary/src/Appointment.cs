@@ -9,7 +9,10 @@ namespace ResourceSchedulingClassLibrary
   {
     NoAction,
     SendEmail,
-    SendAppointment
+    SendAppointment,
+    Customer,
+    User,
+    None = NoAction
   }
 
   /// <summary>
@@ -19,6 +22,9 @@ namespace ResourceSchedulingClassLibrary
   {
     Pass,
     Warn,
-    Fail
+    Fail,
+    Valid = Pass,
+    Warning = Warn,
+    Failed = Fail
   }
 }

@@ -19,7 +19,14 @@ namespace ResourceSchedulingClassLibrary
             HasOnlyCompletedAppointments,
             HasNoCompletedAppointments,
             HasAnyCompletedAppointments,
-            UnconfirmedAppointments
+            UnconfirmedAppointments,
+            Incomplete = HasAppointmentsRemaining,
+            NotCompleted = HasNoCompletedAppointments,
+            Completed = HasOnlyCompletedAppointments,
+            Unscheduled = HasUnscheduledAppointments,
+            NotScheduled = NoAppointmentsScheduled,
+            CompletedApptAPLVersion = HasAnyCompletedAppointments,
+            Unconfirmed = UnconfirmedAppointments
         }
         #endregion
 

@@ -21,6 +21,10 @@ namespace ResourceSchedulingClassLibrary
     Return,
     HeldItems,
     SiteMeasurement,
+    Project,
+    Normal = AdHoc,
+    HeldItem = HeldItems,
+    Retention = HeldItems,
   }
 
   /// <summary>

@@ -4,7 +4,6 @@ using System.Drawing;
 using System.IO;
 using System.Drawing.Imaging;
 using System.Drawing.Drawing2D;
-using DorroTo.Shapes;
 using DorroTo.RenderControl;
 
 namespace ZALDETIA.IInvoiceCreator

@@ -278,7 +278,7 @@ namespace ZALDETIA.ActiveReports
 			// started yet.
 			var cancellationTokenSource = new CancellationTokenSource();
 
-			var printTask = Task.Factory.StartNew(() =>
+			var printTask = System.Threading.Tasks.Task.Factory.StartNew(() =>
 			{
 				try
 				{

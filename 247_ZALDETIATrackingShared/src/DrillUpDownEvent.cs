@@ -28,5 +28,15 @@ namespace ZALDETIA.TrackingShared
 		Assembly,
 		AssemblySequence,
 		Shipment,
+		Explorer,
+		LineItemDetails,
+		ORDERMANAGEDWORKORDER,
+		NULL = None,
+		Default = None,
+		SALESORDER = SalesOrder,
+		LINEITEM = LineItem,
+		WORKORDER = WorkOrder,
+		ASSEMBLY = Assembly,
+		SHIPMENT = Shipment,
 	}
 }

@@ -8,6 +8,9 @@ namespace ZALDETIA.TrackingShared
 	{
 		LineItem,
 		LineItemMaster,
-		LineItemElseLineItemMaster
+		LineItemElseLineItemMaster,
+		WorkOrderOnly,
+		Both,
+		LineItemMasterOnly = LineItemMaster
 	}
 }

@@ -6,6 +6,8 @@ namespace WeltaRia.ProgrammingPoints
     public enum AuthenticateUserActions
     {
         ContinueWithBuiltInAuthentication,
-        SkipBuiltInAuthentication
+        SkipBuiltInAuthentication,
+        // The main program's name for the value above: it then takes the login state the programming point set.
+        DontAuthenticateUserAndUseState = SkipBuiltInAuthentication
     }
 }

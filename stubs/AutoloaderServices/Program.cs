@@ -1,7 +1,7 @@
 // Stand-in for the update web services (SecureServices.asmx, AutoloaderServices.asmx) that the Autoloader and its
 // library call: a SOAP 1.1 responder on a local address that answers from the files of a server folder.
 //   mono AutoloaderServices.exe http://127.0.0.1:8731/ SERVERFOLDER
-// Served: IsAlive, InitializeVersioning, AuthenticateUserSimple, IsLoggedInRemotely, GetRequiredDotNetVersions,
+// Served: IsAlive, InitializeVersioning, AuthenticateUserSimple, AuthenticateUserApp (the client's login), IsLoggedInRemotely, GetRequiredDotNetVersions,
 // CanAutoloaderDownload, GetServerManifestForUser, GetListOfAutoloaderFilesWithVersions, GetApplicationName, and the
 // other calls of a check for updates and of the download of the files that changed. In SERVERFOLDER:
 // users.txt: one "name password" a line, " internal" after it for an internal user; release/: the files of the
@@ -58,6 +58,9 @@ namespace AutoloaderServices
             XElement oSession = oHeader == null ? null : oHeader.Descendants().FirstOrDefault(e => e.Name.LocalName == "SessionID");
             s_sCallSession = oSession == null ? null : oSession.Value;
             Dictionary<string, string> oArgs = oCall.Elements().ToDictionary(e => e.Name.LocalName, e => e.Value);
+            // The fields of a record argument (AuthenticateUserApp's user) are read by their own names.
+            foreach (XElement oField in oCall.Elements().SelectMany(e => e.Elements()).Where(e => !e.HasElements && !oArgs.ContainsKey(e.Name.LocalName)))
+                oArgs[oField.Name.LocalName] = oField.Value;
             Console.WriteLine(oContext.Request.Url.AbsolutePath + " " + sMethod);
 
             XElement oBody;
@@ -70,7 +73,11 @@ namespace AutoloaderServices
                 for (int i = 1; i < aValues.Length; i += 2)
                 {
                     string[] aList = aValues[i + 1] as string[];
-                    oBody.Add(new XElement(Tns + (string)aValues[i], aList == null ? (object)Text(aValues[i + 1]) : aList.Select(v => new XElement(Tns + "string", v))));
+                    // A record goes as its fields' elements, given as name/value pairs.
+                    object[] aRecord = aValues[i + 1] as object[];
+                    oBody.Add(new XElement(Tns + (string)aValues[i], aRecord != null
+                        ? Enumerable.Range(0, aRecord.Length / 2).Select(f => new XElement(Tns + (string)aRecord[2 * f], Text(aRecord[2 * f + 1])))
+                        : aList == null ? (object)Text(aValues[i + 1]) : aList.Select(v => new XElement(Tns + "string", v))));
                 }
             }
             else
@@ -99,6 +106,7 @@ namespace AutoloaderServices
             { "IsAlive", a => new object[] { true } },
             { "InitializeVersioning", a => new object[] { "Success", "outputParams", VersioningOutput() } },
             { "AuthenticateUserSimple", AuthenticateUserSimple },
+            { "AuthenticateUserApp", AuthenticateUserApp },
             { "IsLoggedInRemotely", a => new object[] { s_sCallSession != null && s_oSessions.Contains(s_sCallSession) } },
             { "GetServerManifestForUser", a => new object[] { "Success", "xmlApplications", ApplicationList() } },
             { "GetListOfAutoloaderFilesWithVersions", a => {
@@ -214,17 +222,35 @@ namespace AutoloaderServices
         /// <summary>A user of users.txt with the right password gets a new session; the user's id is made from the name.</summary>
         private static object[] AuthenticateUserSimple(Dictionary<string, string> a)
         {
-            string sUser, sPassword;
+            string sUser, sSession;
             a.TryGetValue("username", out sUser);
-            if (!a.TryGetValue("password", out sPassword)) sPassword = "";
+            if (!Login(sUser, a.ContainsKey("password") ? a["password"] : "", out sSession))
+                return new object[] { false, "userID", Guid.Empty, "sessionID", "", "passwordExpirationDate", DateTime.MinValue };
+            return new object[] { true, "userID", UserId(sUser), "sessionID", sSession, "passwordExpirationDate", DateTime.Today.AddYears(1) };
+        }
+
+        /// <summary>
+        /// The client's login (AuthenticateUserApp, the form of hosts before the key exchange, as this server's versioning
+        /// says): the user record comes back with its id, session and password expiry; a wrong password gets BadUserNameOrPassword.
+        /// </summary>
+        private static object[] AuthenticateUserApp(Dictionary<string, string> a)
+        {
+            string sUser, sPassword, sSession;
+            a.TryGetValue("UserName", out sUser);
+            a.TryGetValue("Password", out sPassword);
+            if (!Login(sUser, sPassword ?? "", out sSession))
+                return new object[] { "BadUserNameOrPassword" };
+            return new object[] { "Success", "u", new object[] { "UserID", UserId(sUser), "UserName", sUser, "SessionID", sSession,
+                "LastUpdate", DateTime.Now, "PasswordExpirationDate", DateTime.Today.AddYears(1) } };
+        }
+
+        private static bool Login(string sUser, string sPassword, out string sSession)
+        {
+            sSession = Guid.NewGuid().ToString("N");
             bool bKnown = sPassword.Length > 0 && File.ReadAllLines(Path.Combine(s_sFolder, "users.txt"))
                 .Select(l => l.Split(' ')).Any(p => p.Length >= 2 && p[0] == sUser && p[1] == sPassword);
-            if (!bKnown)
-                return new object[] { false, "userID", Guid.Empty, "sessionID", "", "passwordExpirationDate", DateTime.MinValue };
-            Guid gUser = UserId(sUser);
-            string sSession = Guid.NewGuid().ToString("N");
-            s_oSessions.Add(sSession);
-            return new object[] { true, "userID", gUser, "sessionID", sSession, "passwordExpirationDate", DateTime.Today.AddYears(1) };
+            if (bKnown) s_oSessions.Add(sSession);
+            return bKnown;
         }
     }
 }

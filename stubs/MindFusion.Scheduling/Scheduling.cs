@@ -19,6 +19,7 @@ namespace MindFusion.Scheduling
         public Color LineColor { get; set; }
         public Brush Brush { get; set; }
         public Image Image { get; set; }
+        public Font HeaderFont { get; set; }
     }
 
     public class CustomBrushes
@@ -41,16 +42,36 @@ namespace MindFusion.Scheduling
     {
     }
 
-    public class Appointment
+    /// <summary>A scheduled item: its times, texts, contacts and look; what the calendar view shows.</summary>
+    public class Item
     {
         public string Id { get; set; }
-        public string Subject { get; set; }
-        public string Details { get; set; }
-        public string Location { get; set; }
+        public string HeaderText { get; set; }
+        public string DescriptionText { get; set; }
         public DateTime StartTime { get; set; }
         public DateTime EndTime { get; set; }
         public ContactList Contacts { get; } = new ContactList();
         public Style Style { get; set; }
+        public object Tag { get; set; }
+        public bool Visible { get; set; } = true;
+    }
+
+    public class Appointment : Item
+    {
+        public string Subject { get { return HeaderText; } set { HeaderText = value; } }
+        public string Details { get { return DescriptionText; } set { DescriptionText = value; } }
+        public string Location { get; set; }
+    }
+
+    public class ItemList : List<Item>
+    {
+    }
+
+    /// <summary>The items and contacts that one or more calendar views show.</summary>
+    public class Schedule
+    {
+        public ItemList Items { get; } = new ItemList();
+        public ContactList Contacts { get; } = new ContactList();
     }
 }
 

@@ -21,6 +21,8 @@ namespace TenTec.Windows.iGridLib
             Cols = new iGColCollection(this);
             Cells = new iGCellCollection(this);
             SelectedRows = new ReadOnlyCollection<iGRow>(m_oSelected);
+            SortObject.Grid = this;
+            GroupObject.Grid = this;
         }
 
         public iGRowCollection Rows { get; }
@@ -41,6 +43,31 @@ namespace TenTec.Windows.iGridLib
 
         public void SetCurRow(int rowIndex) { m_iCurRow = rowIndex; }
 
+        public bool ReadOnly { get; set; }
+        public bool SingleClickEdit { get; set; }
+        public event EventHandler SelectionChanged;
+
+        /// <summary>The cells of the selected rows, row by row.</summary>
+        public ReadOnlyCollection<iGCell> SelectedCells
+        {
+            get
+            {
+                var cells = new List<iGCell>();
+                foreach (iGRow row in m_oSelected)
+                    foreach (iGCol col in Cols) cells.Add(row.GetCell(col));
+                return cells.AsReadOnly();
+            }
+        }
+
+        // It paints nothing, so updates need no batching and grouping only tells the subclass.
+        public void BeginUpdate() { }
+        public void EndUpdate() { }
+        public void Group()
+        {
+            OnBeforeContentsGrouped(EventArgs.Empty);
+            OnAfterContentsGrouped(EventArgs.Empty);
+        }
+
         void ISupportInitialize.BeginInit() { }
         void ISupportInitialize.EndInit() { }
 
@@ -50,7 +77,7 @@ namespace TenTec.Windows.iGridLib
             OnSelectionChanged(EventArgs.Empty);
         }
 
-        protected virtual void OnSelectionChanged(EventArgs e) { }
+        protected virtual void OnSelectionChanged(EventArgs e) { SelectionChanged?.Invoke(this, e); }
         protected virtual void OnBeforeContentsSorted(EventArgs e) { }
         protected virtual void OnAfterContentsSorted(EventArgs e) { }
         protected virtual void OnBeforeContentsGrouped(EventArgs e) { }
@@ -86,6 +113,13 @@ namespace TenTec.Windows.iGridLib
         public int Count { get { return m_oCols.Count; } }
         public iGCol this[int index] { get { return m_oCols[index]; } }
         public iGCol this[string key] { get { return m_oCols.Find(c => c.Key == key); } }
+
+        public iGCol Add(string key, string text, int width)
+        {
+            iGCol col = Add(key, text);
+            col.Width = width;
+            return col;
+        }
 
         public iGCol Add(string key, string text)
         {
@@ -265,7 +299,13 @@ namespace TenTec.Windows.iGridLib
     {
         private readonly List<iGSortItem> m_oItems = new List<iGSortItem>();
 
+        internal iGrid Grid { get; set; }
         public int Count { get { return m_oItems.Count; } }
+
+        public iGSortItem Add(string colKey)
+        {
+            return Add(Grid.Cols[colKey].Index, iGSortOrder.Ascending, iGSortType.Default);
+        }
         public iGSortItem this[int index] { get { return m_oItems[index]; } }
 
         public iGSortItem Add(int colIndex, iGSortOrder order, iGSortType type)

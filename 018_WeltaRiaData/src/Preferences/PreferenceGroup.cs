@@ -13,5 +13,22 @@ namespace ZALDETIA.CommonLibrary
         /// <summary>The security permission a user needs to see the group; empty for every user.</summary>
         public string Security { get; set; }
         public clsPrefHeaderList Headers { get; } = new clsPrefHeaderList();
+
+        /// <summary>The group as XML (its public properties and headers), as a serialized configurator takes it.</summary>
+        public string GetSerialization()
+        {
+            return WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this);
+        }
+
+        /// <summary>Takes the values and headers GetSerialization wrote.</summary>
+        public void LoadSerialization(string xml)
+        {
+            PreferenceGroup loaded = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<PreferenceGroup>(xml);
+            if (loaded == null)
+                return;
+            WeltaRia.WebCommon.XmlPropertySerialization.LoadInto(xml, this);
+            Headers.Clear();
+            Headers.AddRange(loaded.Headers);
+        }
     }
 }

@@ -65,6 +65,15 @@ namespace CentralizedContactsResources {
         }
         
         /// <summary>
+        ///   Looks up a localized string similar to Search Criteria.
+        /// </summary>
+        internal static string SearchCategory {
+            get {
+                return ResourceManager.GetString("SearchCategory", resourceCulture);
+            }
+        }
+        
+        /// <summary>
         ///   Looks up a localized string similar to Search Warning.
         /// </summary>
         internal static string SearchWarning {

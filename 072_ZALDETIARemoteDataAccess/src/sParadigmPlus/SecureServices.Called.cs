@@ -250,10 +250,10 @@ namespace ZALDETIA.RemoteDataAccess.sParadigmPlus {
 
         [System.Web.Services.Protocols.SoapHeader("ZALDETIASoapHeaderValue", Direction = System.Web.Services.Protocols.SoapHeaderDirection.InOut)]
         [System.Web.Services.Protocols.SoapDocumentMethod("http://tempuri.org/InitializeVersioning", RequestNamespace = "http://tempuri.org/", ResponseNamespace = "http://tempuri.org/", Use = System.Web.Services.Description.SoapBindingUse.Literal, ParameterStyle = System.Web.Services.Protocols.SoapParameterStyle.Wrapped)]
-        public ReturnCodes InitializeVersioning(string data, out string output)
+        public ReturnCodes InitializeVersioning(string inputParams, out string outputParams)
         {
-            object[] results = this.Invoke("InitializeVersioning", new object[] {data});
-            output = ((string)(results[1]));
+            object[] results = this.Invoke("InitializeVersioning", new object[] {inputParams});
+            outputParams = ((string)(results[1]));
             return ((ReturnCodes)(results[0]));
         }
 

@@ -68,7 +68,18 @@ namespace ZALDETIA.CommonLibrary.AdvancedSearch
         Exclude = 0,
         NotVisible = 1,
         Visible = 2,
-        VisibleCheckbox = 3
+        VisibleCheckbox = 3,
+        Radio = 4,
+        QuoteSearchResult = 5,
+        Comparison = 6,
+        ftAlias = 7,
+        ftBoolean = 8,
+        Hidden = NotVisible,
+        Viewable = Visible,
+        Text = Visible,
+        ftDefault = Visible,
+        ftNone = Exclude,
+        SelectionCheckBox = VisibleCheckbox
     }
 
     public enum SearchResultErrorCode
@@ -79,7 +90,10 @@ namespace ZALDETIA.CommonLibrary.AdvancedSearch
         /// <summary>
         /// Means the results may have been cut off at a limit.
         /// </summary>
-        MaybeCapped = 3
+        MaybeCapped = 3,
+        TooManyResults = 4,
+        Error = UnknownError,
+        MaxResultLimitExceeded = MaybeCapped
     }
 
     public enum FieldType
@@ -92,7 +106,28 @@ namespace ZALDETIA.CommonLibrary.AdvancedSearch
         DropDownUser = 5,
         DropDownTrueFalse = 6,
         CustomDropDownTrueFalse = 7,
-        DropDownEnum = 8
+        DropDownEnum = 8,
+        Combobox = 9,
+        Integer = 10,
+        InverseBoolean = 11,
+        OrdersOnlyInverseBool = 12,
+        WBCTypeDesc = 13,
+        ftQuoteStatusInt = 14,
+        ftNone = 15,
+        String = EditText,
+        StringField = EditText,
+        ftString = EditText,
+        DateTime = DateTimeRange,
+        DateField = DateTimeRange,
+        ftDate = DateTimeRange,
+        Client = DropDownClient,
+        ftClientGUID = DropDownClient,
+        User = DropDownUser,
+        ftUserGUID = DropDownUser,
+        Enum = DropDownEnum,
+        Boolean = DropDownTrueFalse,
+        BooleanField = DropDownTrueFalse,
+        ftBoolean = DropDownTrueFalse
     }
 
     /// <summary>

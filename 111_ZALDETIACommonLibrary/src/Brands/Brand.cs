@@ -25,6 +25,8 @@ namespace ZALDETIA.CommonLibrary.Brands
         public bool IsHotFix { get; set; }
         public bool IsHotFixMainDB { get; set; }
         public int PKVersion { get; set; }
+        /// <summary>The path of the brand's local product knowledge database file.</summary>
+        public string LocalDatabaseLocation { get; set; }
 
         /// <summary>
         /// A hotfix database gets an ID of its own, above every real brand's (BrandsHelper.SetHotFixBrandIDs).

@@ -10,5 +10,20 @@ namespace ZALDETIA.CommonLibrary.Brands
         {
             return Find(b => b.BrandID == brandID);
         }
+
+        /// <summary>The brands as XML (their public properties), as a serialized configurator takes them.</summary>
+        public string GetSerialization()
+        {
+            return WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this);
+        }
+
+        /// <summary>Replaces the brands with those GetSerialization wrote.</summary>
+        public void LoadSerialization(string xml)
+        {
+            Clear();
+            BrandList loaded = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<BrandList>(xml);
+            if (loaded != null)
+                AddRange(loaded);
+        }
     }
 }

@@ -35,6 +35,9 @@ namespace ZALDETIA.CommonLibrary.Brands
         ClientSetup = 11,
         UserSetup = 12,
         Both = UserAndClient,
+        ShowOnlyAssociatedBrands = 13,
+        ShowItemsWithNoBrands_RestrictedToAssociatedBrands = 14,
+        NotRestricted = None,
     }
 
     /// <summary>

@@ -16,6 +16,7 @@ namespace ZALDETIA.CommonLibrary.DealerVendor
         /// </summary>
         FENMERO = 0,
         Other = 1,
-        Remote = 2
+        Remote = 2,
+        TwoStepDealer = 3
     }
 }

@@ -15,6 +15,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Archived,   // Deprecated value; no quote should have this option
 		Print,
 		Revision,
+		EngineerSpec,
 		Option = TemplateOption,
 	}
 }

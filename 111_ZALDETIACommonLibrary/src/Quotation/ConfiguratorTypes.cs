@@ -78,9 +78,12 @@ namespace ZALDETIA.CommonLibrary
         AssessmentTakeoffConfigurator = 65,
         APT4QuoteLine = 66,
         SystemLogin = 67,
+        MDLConfigurator = 68,
         Default = WindowAndDoor,
         PaardPlus = WindowAndDoor,
         Contractor = ManualLineForContractor,
-        CatalogPricing = Catalog
+        CatalogPricing = Catalog,
+        undefined = NoConfigurator,
+        ConfiguratorVersion1And2 = WindowAndDoor
     }
 }

@@ -13,6 +13,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         Closed,    // Called 'Complete' in the UI
         Entered,
         Booked,
-        AwaitingFulfillment
+        AwaitingFulfillment,
+        None = 0,
+        NoStatus = None
     }
 }

@@ -7,6 +7,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
     {
         System,
         Manual,
-        SystemAndManual
+        SystemAndManual,
+        FreightPerPound,
+        Other
     }
 }

@@ -17,6 +17,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         Dirty = UploadToServer,
         DIRTY_EDIT_REMOTE = UploadToCache,
 		SaveOnLocalServer = QuoteHeader + 1,
-		ForceDirtyBit = SaveOnLocalServer + 1, ContentDirty = UploadToServer
+		ForceDirtyBit = SaveOnLocalServer + 1, ContentDirty = UploadToServer,
+        LocalLinePrice = UploadToCache, NoBitSet = None, Child = JustUploadChildQuoteFlag
 	} 
 }

@@ -4,6 +4,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	{
 		None,
 		InProduction,
-		Produced
+		Produced,
+		Unlocked = None,
+		Locked = InProduction
 	}
 }

@@ -68,6 +68,24 @@ namespace ZALDETIA.CommonLibrary.Quotation
         ReturnEntered = 55,
         Verification = PendingVerification,
         OrderManufacturer = Ordered,
-        Order = Ordered
+        Order = Ordered,
+        AcceptedByBuilder = 56,
+        AcceptedByManufacturer = 57,
+        Unknown = QuoteUnknown,
+        Quote = 58,
+        Queued = 59,
+        PlacedInQueue = 60,
+        bQSPartial = 61,
+        QuoteStatusManufacturable = 62,
+        Maintenance = 63,
+        bQSEstimate = Estimate,
+        bQSInProgress = InProcessing,
+        bQSOrdered = Ordered,
+        bQSProduction = InProduction,
+        QuoteStatusOrdered = Ordered,
+        QuoteStatusNotYetOrdered = Quote,
+        QuoteStatusInProcess = InProcessing,
+        QuoteStatusPartiallyComplete = bQSPartial,
+        OpenSaved = 64
 	}
 }

@@ -8,6 +8,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         Normal,
         TwoStep,
         Unknown,
-        OneStep, Advanced
+        OneStep, Advanced,
+        ChildByDesigner
     }
 }

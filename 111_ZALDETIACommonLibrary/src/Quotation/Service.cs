@@ -7,6 +7,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		NotSpecified,
 		LockUp,
 		Warranty,
+		Searched,
 		None = NotSpecified,
 	}
 

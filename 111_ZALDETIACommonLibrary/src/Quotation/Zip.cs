@@ -96,6 +96,22 @@ namespace ZALDETIA.CommonLibrary
             return ZipData(Encoding.Default.GetBytes(UnZipData(data)));
         }
 
+        /// <summary>GZip of a text as UTF-8 (a stored script).</summary>
+        public static byte[] GZipData(string text)
+        {
+            using (Stream packed = CompressStream(new MemoryStream(Encoding.UTF8.GetBytes(text ?? string.Empty)), true, true))
+                return ((MemoryStream)packed).ToArray();
+        }
+
+        /// <summary>The text of GZipData's bytes; null gives null.</summary>
+        public static string GUnZipData(byte[] data)
+        {
+            if (data == null)
+                return null;
+            using (Stream text = DeCompressStream(new MemoryStream(data), true, true))
+                return Encoding.UTF8.GetString(((MemoryStream)text).ToArray());
+        }
+
         /// <summary>
         /// GZip of the whole stream (from its start when rewind is set) into a new stream at position 0.
         /// </summary>

@@ -16,7 +16,12 @@ namespace ZALDETIA.CommonLibrary.Scheduling
         WIP = 1,
         Complete = 2,
         Batched = 3,
-        All = 4
+        All = 4,
+        Unknown = 5,
+        Scheduled = NotStarted,
+        InProduction = WIP,
+        Started = WIP,
+        Manufactured = Complete
     }
 
     #region Backorders
@@ -142,7 +147,8 @@ namespace ZALDETIA.CommonLibrary.Scheduling
         Unapproved = 5,
         [EnumDescription("Posted (Read Only)")]
         PostedReadOnly = 6,
-        ManuallyClosed = 7
+        ManuallyClosed = 7,
+        Pending = None
     }
 
     /// <summary>
@@ -177,6 +183,12 @@ namespace ZALDETIA.CommonLibrary.Scheduling
         Backordered,
         None = NotScheduled,
         Completed = Manufactured,
+        Planned = Scheduled,
+        Complete = Manufactured,
+        WIP = InProduction,
+        Unscheduled = NotScheduled,
+        WOStart = 11,
+        Released = 12
     }
     public enum SchedulerChangeStartDateOption
     {

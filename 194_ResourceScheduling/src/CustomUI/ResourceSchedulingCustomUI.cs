@@ -1,11 +1,9 @@
 using System;
 using System.Collections.Generic;
-using ZALDETIA.CustomUIFramework.Interface;
 using ZALDETIA.CustomUIFramework.Events;
 using ZALDETIA.CustomUIFramework;
 using System.Windows.Forms;
 using ResourceSchedulingClassLibrary;
-using ResourceSchedulingClassLibrary.Structs;
 using ZALDETIA.ApplicationObject;
 
 namespace ResourceScheduling.CustomUI

@@ -10,6 +10,7 @@ using System.Text;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
+using Constants = ZALDETIA.CommonLibrary.Constants;
 
 namespace WeltaRia
 {

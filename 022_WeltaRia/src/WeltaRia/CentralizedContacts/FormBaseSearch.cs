@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Windows.Forms;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonUI;
 using DorroTo.PropControl;
 using ZALDETIA.Errorhandler;
 
@@ -430,7 +429,7 @@ namespace WeltaRia.CentralizedContacts
 		{
 			SearchParmList list = new SearchParmList();
 
-			foreach(PropAttributeItem att in propControlSearch.Categories[0].AttributePropItems)
+			foreach(PropAttributeItem att in ((PropCategoryItem)propControlSearch.Categories[0]).AttributePropItems)
 			{
 				SearchParm cParm =(SearchParm)att.Tag;
 				if(att.Attribute != null && att.Attribute.Trim().Length > 0)

@@ -29,5 +29,7 @@ namespace ZALDETIA.Authenticate
 		NoDatabase, UsernameAvailable, AccountLocked, Duplicate, RegisterSendEmail, FailActivateUser,
 		FailPasswordCreation, FailPreLoginCriteria, Disjoint,
 		InvalidLogin = BadUserNameOrPassword,
+		// Names the main program uses for the states above (same values).
+		Successful = Success, MultipleSessionsNotAllowed = AlreadyLoggedIn,
 	}
 }

@@ -53,7 +53,10 @@ namespace ZALDETIA.Authenticate
 		    AddUpdateDeferredConversionDataFailed = (int)1 << 14,
 		    NoClientsForUsersException        = (int)1 << 15,
 		    UnknownException                  = (int)1 << 16,
-		    UserDeclinedEULA                  = (int)1 << 17
+		    UserDeclinedEULA                  = (int)1 << 17,
+		    // Names the main program uses for the codes above (same values).
+		    SyncInternalUsersExceptionOccurredOnLogin = AuthenticationFailed,
+		    EULAWasNotAccepted                = UserDeclinedEULA
 	    }
 	    #endregion
         #region Private Members
@@ -194,8 +197,8 @@ namespace ZALDETIA.Authenticate
 	            else
 	            {
 	                // Every other server code is treated as a bad user name or password; the code
-	                // is shown in the message.
-	                Progress.SetText(progress, String.Format(AuthenticateResources.Strings.AccessDeniedWithErrorMessage, webStatus.ToString()));
+	                // is shown in the message, after the user and the application refused.
+	                Progress.SetText(progress, String.Format(AuthenticateResources.Strings.AccessDeniedWithErrorMessage, userin.UserName, Appl, webStatus.ToString()));
 	                status = LoginStatus.BadUserNameOrPassword;
 	            }
 	        }

@@ -34,5 +34,20 @@ namespace ZALDETIA.CommonLibrary
                 Add(group);
             }
         }
+
+        /// <summary>The groups as XML (their public properties and headers), as a serialized configurator takes them.</summary>
+        public string GetSerialization()
+        {
+            return WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this);
+        }
+
+        /// <summary>Replaces the groups with those GetSerialization wrote.</summary>
+        public void LoadSerialization(string xml)
+        {
+            Clear();
+            PreferenceGroupList loaded = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<PreferenceGroupList>(xml);
+            if (loaded != null)
+                AddRange(loaded);
+        }
     }
 }

@@ -166,6 +166,16 @@ namespace ZALDETIA.CommonLibrary.CentralizedProductFiltering
         /// <summary>
         /// The sets as bytes (UTF-8 XML): one CentralizedProductFilterRuleSet element each, keyed by its BrandId.
         /// </summary>
+        public string GetSerialization()
+        {
+            XmlDocument document = new XmlDocument();
+            XmlElement root = document.CreateElement("CentralizedProductFilterRuleSets");
+            document.AppendChild(root);
+            foreach (CentralizedProductFilterRuleSet set in Values)
+                root.AppendChild(document.ImportNode(set.GetSerialization(), true));
+            return document.OuterXml;
+        }
+
         public void LoadBinarySerialization(byte[] data)
         {
             Clear();

@@ -8,5 +8,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
         Manufactured = 2,
         Approved = 3,
         Canceled = 4,
+        SpecialInstructions = 5,
+        PartiallyComplete = 6,
+        Manufacturing = 7,
+        Hold = 8,
+        CompleteInvoiced = 9,
+        Complete = Manufactured,
     }
 }

@@ -1,0 +1,75 @@
+// DatePicker: missing from the first commit; written from its callers (123's ship date screens): a date field
+// whose Value is DateTime.MinValue when no date is set, with a Today and a None button and the dates its
+// ExcludedDays refuse (refused outright when LockExcludedDays is set).
+using System;
+using System.Windows.Forms;
+
+namespace DorroTo.ZALDETIACalendarControl
+{
+    public class DatePicker : UserControl
+    {
+        private readonly DateTimePicker picker = new DateTimePicker { Format = DateTimePickerFormat.Short, ShowCheckBox = true, Dock = DockStyle.Fill };
+        private readonly Button btnToday = new Button { Text = "Today", Dock = DockStyle.Right, Width = 50 };
+        private readonly Button btnNone = new Button { Text = "None", Dock = DockStyle.Right, Width = 50 };
+        private DateTime value = DateTime.MinValue;
+        private bool setting;
+
+        public event EventHandler DateChanged;
+
+        public ExcludedDates ExcludedDays { get; set; } = new ExcludedDates { MinDate = DateTime.MinValue, MaxDate = DateTime.MaxValue };
+        public bool LockExcludedDays { get; set; }
+
+        public DatePicker()
+        {
+            Height = picker.Height;
+            Controls.Add(picker);
+            Controls.Add(btnToday);
+            Controls.Add(btnNone);
+            picker.ValueChanged += (s, e) => { if (!setting) Pick(picker.Checked ? picker.Value.Date : DateTime.MinValue); };
+            btnToday.Click += (s, e) => Pick(DateTime.Today);
+            btnNone.Click += (s, e) => Pick(DateTime.MinValue);
+        }
+
+        public DateTime Value
+        {
+            get { return value; }
+            set
+            {
+                DateTime date = value == DateTime.MinValue ? value : value.Date;
+                if (date == this.value) return;
+                this.value = date;
+                Show(date);
+                DateChanged?.Invoke(this, EventArgs.Empty);
+            }
+        }
+
+        public void EnableTodayButton(bool enable) => btnToday.Visible = enable;
+        public void EnableNoneButton(bool enable) => btnNone.Visible = enable;
+
+        // The first day from today on (or the first allowed day) that ExcludedDays lets through; MinValue if none.
+        public DateTime NextAvailDate()
+        {
+            DateTime day = DateTime.Today > ExcludedDays.MinDate ? DateTime.Today : ExcludedDays.MinDate.Date;
+            for (int i = 0; i < 3660 && day < DateTime.MaxValue.Date; i++, day = day.AddDays(1))
+                if (!ExcludedDays.IsExcluded(day)) return day;
+            return DateTime.MinValue;
+        }
+
+        // A date the user picks: refused (the shown date goes back) when it is excluded and the days are locked.
+        private void Pick(DateTime date)
+        {
+            if (LockExcludedDays && date != DateTime.MinValue && ExcludedDays.IsExcluded(date))
+                Show(value);
+            else
+                Value = date;
+        }
+
+        private void Show(DateTime date)
+        {
+            setting = true;
+            picker.Checked = date != DateTime.MinValue;
+            if (date != DateTime.MinValue && date >= picker.MinDate && date <= picker.MaxDate) picker.Value = date;
+            setting = false;
+        }
+    }
+}

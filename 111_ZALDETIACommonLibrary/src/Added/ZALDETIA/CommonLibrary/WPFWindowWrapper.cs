@@ -1,0 +1,27 @@
+// WPFWindowWrapper: missing from the first commit; written from its callers: the base of the suite's WPF windows
+// (029, 078, 009 ...), and the helper that gives a WPF window the Windows Forms icon of the form that opens it.
+using System.Drawing;
+using System.IO;
+using System.Windows;
+using System.Windows.Media.Imaging;
+
+namespace ZALDETIA.CommonLibrary
+{
+    public class WPFWindowWrapper : Window
+    {
+        /// <summary>
+        /// Gives the window the icon; a null icon leaves the window's own.
+        /// </summary>
+        public static void SetIconFromWinFormsIcon(Window window, Icon icon)
+        {
+            if (icon == null)
+                return;
+            using (MemoryStream stream = new MemoryStream())
+            {
+                icon.Save(stream);
+                stream.Position = 0;
+                window.Icon = BitmapFrame.Create(stream, BitmapCreateOptions.None, BitmapCacheOption.OnLoad);
+            }
+        }
+    }
+}
