@@ -1703,51 +1703,51 @@ namespace ZALDETIA.AdvancedSearch
 
             if (bHasClientStatement)
             {
-                searchParams.RequiredJoins |= RequiredJoins.ClientJoin;
+                searchParams.RequiredJoins |= SqlSearchParameters.SearchJoins.INNER_JOIN_CLIENTS;
             }
             if (bHasDealerVendorStatement)
             {
-                searchParams.RequiredJoins |= RequiredJoins.DealerVendorJoin;
+                searchParams.RequiredJoins |= SqlSearchParameters.SearchJoins.INNER_JOIN_DEALER_VENDORS;
             }
             if (bHasLineItemDealerVendorStatement)
             {
-                searchParams.RequiredJoins |= RequiredJoins.LineItemDealerVendorJoin;
+                searchParams.RequiredJoins |= SqlSearchParameters.SearchJoins.INNER_JOIN_LINE_ITEM_MASTER;
             }
             if (bHasDealerVendorQuoteStatement)
             {
-                searchParams.RequiredJoins |= RequiredJoins.QuoteDealerVendorJoin;
+                searchParams.RequiredJoins |= SqlSearchParameters.SearchJoins.INNER_JOIN_DEALER_VENDOR_QUOTES;
             }
             if (bHasQuoteShippingAddress)
             {
-                searchParams.RequiredJoins |= RequiredJoins.QuoteShippingJoin;
+                searchParams.RequiredJoins |= SqlSearchParameters.SearchJoins.INNER_JOIN_QUOTE_SHIPPING_ADDRESS;
             }
             if (bHasShippingAddressStatement)
             {
-                searchParams.RequiredJoins |= RequiredJoins.SoldToQuoteShippingJoin;
+                searchParams.RequiredJoins |= SqlSearchParameters.SearchJoins.INNER_JOIN_QUOTE_SOLD_TO_SHIPPING_ADDRESS;
             }
             if (bHasQuoteBillingAddress)
             {
-                searchParams.RequiredJoins |= RequiredJoins.QuoteBillingJoin;
+                searchParams.RequiredJoins |= SqlSearchParameters.SearchJoins.INNER_JOIN_QUOTE_BILLING_ADDRESS;
             }
             if (bHasSoldToBillingAddress)
             {
-                searchParams.RequiredJoins |= RequiredJoins.SoldToQuoteBillingJoin;
+                searchParams.RequiredJoins |= SqlSearchParameters.SearchJoins.INNER_JOIN_QUOTE_SOLD_TO_BILLING_ADDRESS;
             }
             if (bHasUserStatement)
             {
-                searchParams.RequiredJoins |= RequiredJoins.UsersJoin;
+                searchParams.RequiredJoins |= SqlSearchParameters.SearchJoins.INNER_JOIN_USERS;
             }
             if (bHasCategoryStatement)
             {
-                searchParams.RequiredJoins |= RequiredJoins.ProductCategoryJoin;
+                searchParams.RequiredJoins |= SqlSearchParameters.SearchJoins.LEFT_JOIN_PRODUCT_CATEGORY_TO_QUOTE;
             }
             if (bHasJobStatement)
             {
-                searchParams.RequiredJoins |= RequiredJoins.CustomerProjectInformationJoin;
+                searchParams.RequiredJoins |= SqlSearchParameters.SearchJoins.LEFT_JOIN_CUSTOMER_PROJECT_INFORMATION;
             }
             if (bHasJobInfoAddressStatement)
             {
-                searchParams.RequiredJoins |= RequiredJoins.SoldToJobInfo;
+                searchParams.RequiredJoins |= SqlSearchParameters.SearchJoins.INNER_JOIN_QUOTE_SOLD_TO_JOB_INFO_ADDRESS;
             }
             searchParams.OrderByClause = " Order By " + archiveTable + ".CreationDate DESC ";
 

@@ -16,7 +16,6 @@ using ZALDETIA.User;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationConfiguration;
 using WeltaRia.WebCommon;
-using ZALDETIA.AdvancedSearch.ConversionCalculation;
 using CommonLibraryResources;
 
 namespace ZALDETIA.AdvancedSearch

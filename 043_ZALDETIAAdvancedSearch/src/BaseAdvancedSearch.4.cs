@@ -7,9 +7,6 @@ using System.Resources;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.AdvancedSearch;
-using ZALDETIA.DataAccess;
-using ZALDETIA.DataAccess.Remote;
-using ZALDETIA.DataAccess.WebServicesInterface;
 using WeltaRia;
 
 namespace ZALDETIA.AdvancedSearch

@@ -8,13 +8,10 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary.AdvancedSearch;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.WebServicesCommon;
 
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.ApplicationConfiguration;
 using WeltaRia.WebCommon;
-using ZALDETIA.CommonLibrary.User;
-using ZALDETIA.CommonLibrary.Enumerations;
 using System.Data.SqlClient;
 
 namespace ZALDETIA.AdvancedSearch
@@ -266,7 +263,7 @@ namespace ZALDETIA.AdvancedSearch
 		
 		/// <summary>
 		/// Manufacturers always use local data access. Other users go through the web service when
-		/// it is enabled, which fills a fresh list by ref.
+		/// it is enabled, which hands back a fresh list.
 		/// </summary>
 		private void GetAssociatedUsers()
 		{
@@ -280,7 +277,7 @@ namespace ZALDETIA.AdvancedSearch
 				{
 					UserDataMgtList users= new UserDataMgtList();
 
-					m_oRemoteDataAccess.GetUsersCorrespondingTo(this.m_gUserID, m_bManufacturer,ref users);
+					m_oRemoteDataAccess.GetUsersCorrespondingTo(this.m_gUserID, m_bManufacturer,out users);
 
 					m_alUsers = users;
 				}
@@ -307,7 +304,7 @@ namespace ZALDETIA.AdvancedSearch
 		}
 
 		/// <summary>
-		/// Remote search path. The service fills resultBytes by ref. A null or empty array is
+		/// Remote search path. The service fills resultBytes (an out argument). A null or empty array is
 		/// treated as an error, so the caller always receives a SearchResult, possibly with no
 		/// rows.
 		/// </summary>
@@ -318,7 +315,7 @@ namespace ZALDETIA.AdvancedSearch
 			byte[] resultBytes = new byte[0];
 
 			// Advanced search binary
-			m_oRemoteDataAccess.DoAdvanceSearchBinary2(this.m_oSearch, this.m_gUserID, m_bSearchArchive, ref resultBytes, this.SearchContext);
+			m_oRemoteDataAccess.DoAdvanceSearchBinary2(this.m_oSearch, this.m_gUserID, m_bSearchArchive, out resultBytes, this.SearchContext);
 
 			if (resultBytes != null && resultBytes.Length > 0)
 				oSearchResult.LoadBinarySerialization(resultBytes);

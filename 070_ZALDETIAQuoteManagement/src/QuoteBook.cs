@@ -327,7 +327,7 @@ namespace ZALDETIA.QuoteManagement
                             }
 
                             //get whether any line masters have been purged off server.
-                            rc = m_oAppObject.RemoteDataAccess.ValidLineItemMasterIDS(m_oQuote.QuotationID, alLineItemMasters, ref bLineItemMastersExisted);
+                            rc = m_oAppObject.RemoteDataAccess.ValidLineItemMasterIDS(m_oQuote.QuotationID, alLineItemMasters, out bLineItemMastersExisted);
                             if (rc == ReturnCodes.rdarcOK)
                             {
                                 if (bLineItemMastersExisted)

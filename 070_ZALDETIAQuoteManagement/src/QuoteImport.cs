@@ -4,7 +4,6 @@ using System.Windows.Forms;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Quotation.ApplicationLocking;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia.DaltaRix;

@@ -345,7 +345,7 @@ namespace ZALDETIA.QuoteManagement
                             }
                             // oNeedsDownload stays false if the server does not set it, which ends
                             // in the missing-line-item error below.
-                            retLastUpdatedRC = m_oAppObject.RemoteDataAccess.ValidLineItemMasterIDS(m_oQuote.QuotationID, ids, ref oNeedsDownload);
+                            retLastUpdatedRC = m_oAppObject.RemoteDataAccess.ValidLineItemMasterIDS(m_oQuote.QuotationID, ids, out oNeedsDownload);
                             if (retLastUpdatedRC == ReturnCodes.SUCCESS)
                             {
                                 if (oNeedsDownload)

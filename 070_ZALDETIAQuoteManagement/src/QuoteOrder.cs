@@ -7,7 +7,6 @@ using ZALDETIA.CommonLibrary.PerformanceData;
 using WeltaRia.DaltaRix;
 using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.WebCommon;
-using ZALDETIA.QuoteManagement.QuoteManagementResources;
 using ZALDETIA.RemoteDataAccess;
 using System.Windows.Forms;
 using System.Collections.Generic;

@@ -6,7 +6,6 @@ using System.Windows.Forms;
 using System.Xml;
 
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.Dialogs;
 
 
 using ZALDETIA.CommonLibrary;
@@ -15,7 +14,6 @@ using WeltaRia.WebCommon;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
 using WeltaRia.DaltaRix;
-using WeltaRia.Quote;
 
 namespace ZALDETIA.QuoteManagement
 {

@@ -4,10 +4,8 @@ using System.Xml.Serialization;
 using System.Xml.Schema;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Highlights;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.ModuleSecurity;
 
 namespace WeltaRia
 {

@@ -1,5 +1,6 @@
 using ZALDETIA.CommonLibrary;
 using System.Threading.Tasks;
+using Task = System.Threading.Tasks.Task;
 
 namespace WeltaRia
 {

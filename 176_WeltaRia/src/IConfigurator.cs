@@ -10,7 +10,6 @@ using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.PerformanceData;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.StockUnits;
-using ZALDETIA.CommonLibrary.Utility;
 using WeltaRia;
 using WeltaRia.Log;
 using WeltaRia.ProgrammingPoints;

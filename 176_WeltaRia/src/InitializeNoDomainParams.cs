@@ -7,10 +7,8 @@ using System.Xml;
 using System.Xml.Serialization;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Highlights;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.ModuleSecurity;
 
 namespace WeltaRia
 {

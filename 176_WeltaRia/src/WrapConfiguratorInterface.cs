@@ -7,7 +7,6 @@ using ZALDETIA.CommonLibrary.PerformanceData;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.StockUnits;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.Quotation.ClassObjects.CommandQueues;
 
 using WeltaRia.Log;
 using WeltaRia.ProgrammingPoints;
@@ -27,7 +26,7 @@ namespace WeltaRia
     /// IConfiguratorNoDomain. Every object crosses the boundary as its serialization, so the
     /// wrapped configurator never shares object references with the caller.
     /// </summary>
-    public class WrapConfiguratorInterface : IConfiguratorNoDomain
+    public partial class WrapConfiguratorInterface : IConfiguratorNoDomain
 	{
 
 		/// <summary>

@@ -68,6 +68,7 @@ namespace Suite.Tests
             finally
             {
                 TerminalServer.ForceTerminalSessionForTesting = false;
+                ZALDETIA.Versioning.ApplicationVersioning.ResetServerVersioning();
                 server.Kill();
                 Directory.Delete(dir, true);
             }

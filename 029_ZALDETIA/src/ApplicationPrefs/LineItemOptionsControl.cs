@@ -2,7 +2,6 @@ using System;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonUI;
 using ZALDETIA.GeneralUI.GeneralUIResources;
 using System.ComponentModel;
 

@@ -3,7 +3,6 @@ using System.Windows.Forms;
 
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonUI;
 using ZALDETIA.LocalDataAccess;
 namespace ZALDETIA.ApplicationPrefs
 {

@@ -17,8 +17,6 @@ using DorroTo.PropControl;
 using ZALDETIA.CommonLibrary.AdvancedSearch;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.WebCommon;
-using ZALDETIA.Components;
-using ZALDETIA.ErrorHandler;
 using ZALDETIA.CommonLibrary.DealerVendor;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.NameValue;

@@ -1,11 +1,6 @@
 using System;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Quotation.Calculation;
-using ZALDETIA.CommonLibrary.SearchResults;
-using ZALDETIA.CommonUI.Common.Collections;
-using ZALDETIA.GeneralUI.CustomControl;
-using ZALDETIA.GeneralUI.SearchControl;
 using System.Globalization;
 
 namespace ZALDETIA.GeneralUI

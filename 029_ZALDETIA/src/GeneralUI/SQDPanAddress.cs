@@ -787,7 +787,7 @@ namespace ZALDETIA.GeneralUI
 	public class SQDPanClientShipAddr : SQDPanAddress
 	{
 		#region Declarations
-		private IDataAccess m_DA;
+		private IDataAccess.IDataAccess m_DA;
 		#endregion
 
 		#region Constructor
@@ -843,7 +843,7 @@ namespace ZALDETIA.GeneralUI
 	public class SQDPanClientBillAddr : SQDPanAddress
 	{
 		#region Declarations
-		private IDataAccess m_DA;
+		private IDataAccess.IDataAccess m_DA;
 		#endregion
 
 		#region Constructors

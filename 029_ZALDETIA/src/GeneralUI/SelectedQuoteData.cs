@@ -5,12 +5,10 @@ namespace ZALDETIA.GeneralUI
     using System.Windows.Forms;
 
     using ZALDETIA.CommonLibrary;
-    using ZALDETIA.CommonLibrary.Address;
     using ZALDETIA.CommonLibrary.Quotation;
     using ZALDETIA.ApplicationObject;
     using ZALDETIA.RemoteDataAccess;
 
-    using CommonUI;
 
     /// <summary>
     /// Base for one selectable quote data column or panel. The LoadData, SaveData and ValidData

@@ -234,17 +234,17 @@ namespace ZALDETIA.GeneralUI
 				
 				GenernalPropctl.ClearMe();
 				GenernalPropctl.SetupStyle(false);
-				GenernalPropctl.PropertyChanged += new Controls.PropControl.PropControl.OnPropertyChangeHandler(OnPropChangedMe);
+				GenernalPropctl.PropertyChanged += new DorroTo.PropControl.PropControl.OnPropertyChangeHandler(OnPropChangedMe);
 				GenernalPropctl.ActiveComboBox.KeyDown += new KeyEventHandler(this.activeComboBox_KeyDown);
 				Guid CategoryGuid = GenernalPropctl.AddCategory("General Fields");
 				
 				addressPropCtrl.ClearMe();
 				addressPropCtrl.SetupStyle(false);
-				addressPropCtrl.PropertyChanged += new Controls.PropControl.PropControl.OnPropertyChangeHandler(OnPropChangedMe);
+				addressPropCtrl.PropertyChanged += new DorroTo.PropControl.PropControl.OnPropertyChangeHandler(OnPropChangedMe);
 				addressPropCtrl.ActiveComboBox.KeyDown += new KeyEventHandler(this.activeComboBox_KeyDown);
 				Guid AddressCategory = addressPropCtrl.AddCategory("Address Fields");
 
-				Controls.PropControl.PropAttributeItem oNewAttribute = null;
+				DorroTo.PropControl.PropAttributeItem oNewAttribute = null;
 				for (int i = 0; i < oFieldList.Count; i++)
 				{
 					Field oField = oFieldList[i];
@@ -353,10 +353,10 @@ namespace ZALDETIA.GeneralUI
 			}
 		}
 
-		private void OnPropChangedMe(object o, Controls.PropControl.PropChangeEventArgs e)
+		private void OnPropChangedMe(object o, DorroTo.PropControl.PropChangeEventArgs e)
 		{
 			string strAnswer = (string)e.Answer;
-			Controls.PropControl.PropAttributeItem oAttribute = e.Attribute;
+			DorroTo.PropControl.PropAttributeItem oAttribute = e.Attribute;
 			Field oField = m_oAdvancedSearch.SearchObject.GetField(oAttribute.ID);
 			if (oField != null)
 			{

@@ -10,7 +10,6 @@ using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.ApplicationObject;
 using WeltaRia;
-using ZALDETIA.CommonUI;
 using ZALDETIA.GeneralUI.GeneralUIResources;
 
 namespace ZALDETIA.GeneralUI

@@ -249,8 +249,8 @@ namespace WeltaRia
         private System.Windows.Forms.Panel pnlBottom;
         private System.Windows.Forms.Panel pnlMOTD;
         private System.Windows.Forms.Panel pnlBrandAssociations;
-        private GeneralUI.BrandAssociations ctrlBrandAssociations;
-        private GeneralUI.ApplicationAssociations ctrlApplicationAssociations;
+        private ZALDETIA.GeneralUI.BrandAssociations ctrlBrandAssociations;
+        private ZALDETIA.GeneralUI.ApplicationAssociations ctrlApplicationAssociations;
 
     }
 }

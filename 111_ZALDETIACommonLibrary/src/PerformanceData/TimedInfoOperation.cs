@@ -63,7 +63,7 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 		AssessmentQuestionChange, /// <summary>Times questions in the role-based assessment change</summary>
 		BuildMoreLinesCreated, // Number of times import code is called
 		BOMCalculation_Single,
-		QuoteOpen, PPSLookup, Launch = ParadigmPlusOpen, QuoteSave = QuoteSaveProcessing,
+		QuoteOpen, PPSLookup, SetAnswerString, Launch = ParadigmPlusOpen, QuoteSave = QuoteSaveProcessing,
 		SystemLoginTime = Login, SplashScreenAuthentication = Authentication, SplashScreenLocalSynchronization = LoginSync
 	}
 }

@@ -2,7 +2,6 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.IDataAccess;
 using WeltaRia.ProgrammingPoints;
-using ZALDETIA.UserClass;
 using ResourceSchedulingClassLibrary;
 using ZALDETIA.HelperClasses.Resources;
 

@@ -5,7 +5,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.HelperClasses.Resources;
-using WeltaRia.BaseFees;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.WebCommon;
 

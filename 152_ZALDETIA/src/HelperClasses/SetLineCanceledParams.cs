@@ -4,7 +4,6 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.Security;
 
 namespace ZALDETIA.HelperClasses
 {

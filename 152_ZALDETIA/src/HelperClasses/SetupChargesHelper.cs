@@ -1,6 +1,5 @@
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Pricing;
 using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.ProgrammingPoints;
 using System;

@@ -19,7 +19,7 @@ namespace WeltaRia
   /// <summary>
   /// Interaction logic for ucCollectSignatures.xaml
   /// </summary>
-  public partial class ucCollectSignatures : Window
+  public partial class ucCollectSignatures : System.Windows.Window
   {
     private string m_sCustomerName;
     private string m_sAcceptedName;

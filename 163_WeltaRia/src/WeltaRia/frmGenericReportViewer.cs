@@ -19,7 +19,7 @@ namespace WeltaRia
         private const string HELP_FILE_TOPIC = @"CalnoVio/Intro_to_CalnoVio/Introduction_to_CalnoVio.htm";
         private System.Type m_assemblyType;
 		private ZALDETIA.ActiveReports.ActiveReportWrapper m_oActiveReport;
-        private ActiveReports.ActiveReportViewer viewer1;
+        private ZALDETIA.ActiveReports.ActiveReportViewer viewer1;
         private System.Windows.Forms.MainMenu mainMenu1;
         private System.Windows.Forms.MenuItem menuItemFile;
         private System.Windows.Forms.MenuItem menuItemFileExport;
@@ -69,7 +69,7 @@ namespace WeltaRia
             {
 				// The report is released before the viewer that shows it. DisposeReport takes the
 				// field by ref, so it can clear it.
-				Reporting.ReportHelper.DisposeReport(ref this.m_oActiveReport);
+				ZALDETIA.Reporting.ReportHelper.DisposeReport(ref this.m_oActiveReport);
 
                 // This needs to be properly garbage collected
                 if (viewer1 != null)

@@ -20,7 +20,6 @@ using System.Net;
 using WeltaRia.SplashScreen;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.CommonLibrary.Credentials;
 using ZALDETIA.User;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia.WebCommon;

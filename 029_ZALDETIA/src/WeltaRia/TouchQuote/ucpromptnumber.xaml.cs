@@ -7,7 +7,6 @@ using System.Windows.Controls;
 using System.Windows.Input;
 using System.Windows.Media;
 using ZALDETIA.GeneralUI;
-using ZALDETIA.GeneralUI.TemplateGeneration;
 using System.Reflection;
 using System.Windows.Media.Animation;
 using System.Threading;

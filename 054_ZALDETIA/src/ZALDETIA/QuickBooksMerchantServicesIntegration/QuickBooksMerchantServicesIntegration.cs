@@ -651,7 +651,7 @@ namespace ZALDETIA.QuickBooksMerchantServicesIntegration
                 }
                 else
                 {
-                    AppObject.RemoteDataAccess.GetQBMSConnectionTicketForClient(gClientID, ref strConnectionTicket);
+                    AppObject.RemoteDataAccess.GetQBMSConnectionTicketForClient(gClientID, out strConnectionTicket);
                 }
             }
             return strConnectionTicket;
