@@ -116,6 +116,8 @@ namespace WeltaRia
         public bool ApplyUnansweredInsteadOfDefaultAnswer { get; set; }
         public bool AlternateValuesEnabled { get; set; }
         public string AllowedCharactersRegEx { get; set; } = string.Empty;
+        public string CustomDimensionNameWidth { get; set; } = string.Empty;
+        public string CustomDimensionNameHeight { get; set; } = string.Empty;
         public string MullWidthQuestionName { get; set; } = "Mull Width";
         public string MullHeightQuestionName { get; set; } = "Mull Height";
         public string MullOptionQuestionName { get; set; } = "Mull Option";

@@ -7,6 +7,8 @@ namespace WeltaRia
     {
         Filtered,
         Selected,
-        NotSelected
+        NotSelected,
+        Selectable = NotSelected,
+        Disabled = Filtered
     }
 }

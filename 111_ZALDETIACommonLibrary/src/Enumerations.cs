@@ -78,13 +78,16 @@ namespace ZALDETIA.CommonLibrary
     public enum SetupChargeDiscountTypes
     {
         CalculatedFromLine, // Base them on a quote line
-        FromDiscountCode // Base them on the global setup charge discount code
+        FromDiscountCode, // Base them on the global setup charge discount code
+        DiscountCode = FromDiscountCode,
+        AutomaticallyCalculated = CalculatedFromLine
     }
 
     public enum SetupChargePriceTypes
     {
         Qty, // Base on the number of line items
-        Flat // Base on the total price of the quote's line items
+        Flat, // Base on the total price of the quote's line items
+        FixedAmount
     }
 
     /// <summary>
@@ -95,7 +98,8 @@ namespace ZALDETIA.CommonLibrary
     {
         Qty,
         Value,
-        ValueIgnoreLineQty
+        ValueIgnoreLineQty,
+        QtyPerInches
     }
 
     /// <summary>
@@ -215,6 +219,11 @@ namespace ZALDETIA.CommonLibrary
         Error,
         Success = Processed,
         eComplete = Processed,
+        Not_Processed = Error + 1,
+        VoidCriteriaNotMetVoidCanceled,
+        VoidTransactionDenied,
+        Voided,
+        Refunded,
     }
 
     /// <summary>
@@ -290,7 +299,9 @@ namespace ZALDETIA.CommonLibrary
         None = NotApplicable,
         Standard = 8, Contractor = 9, Normal = Standard, Dealer = DCP,
         FENMERO = 10,
-        QSR = 11
+        QSR = 11,
+        ManualItem = 12,
+        Desktop = 13
     }
 
     public enum UserInfoTabEnum
@@ -338,6 +349,8 @@ namespace ZALDETIA.CommonLibrary
         None = 0,
         GlobalChange = 1,
         LineDefaults = 2,
+        DefaultsSuggested = LineDefaults,
+        ChangesForGlobalOffered = GlobalChange,
     }
 
     public enum WPFTextAlignment
@@ -438,7 +451,11 @@ namespace ZALDETIA.CommonLibrary
         No,
         Yes,
         Tax1Only,
-        Tax2Only
+        Tax2Only,
+        NoCharge = No,
+        TaxCharge = Yes,
+        NoCharge1TaxCharge = Tax1Only,
+        NoCharge2TaxCharge = Tax2Only
     }
 
     public enum TaxFieldTypes

@@ -3,6 +3,7 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum ErrorTypes
     {
-        Error = 0
+        Error = 0,
+        ClientErrors = 1
     }
 }

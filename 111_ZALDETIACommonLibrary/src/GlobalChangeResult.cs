@@ -23,6 +23,10 @@ namespace ZALDETIA.CommonLibrary
         UnexpectedErrorInGlobalChanges,
         UnexpectedErrorWhenApplyingGlobalChange,
         Success,
-        NotChanged
+        NotChanged,
+        UnSuccessful,
+        CanceledFromOverride,
+        IndividualLineSeriesChangesCanceled,
+        Successful = Success
     }
 }

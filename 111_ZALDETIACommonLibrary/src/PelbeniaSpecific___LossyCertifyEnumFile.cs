@@ -502,7 +502,12 @@ namespace ZALDETIA.CommonLibrary
 		AlreadyLoggedInFail = AlreadyLoggedIn, LastLoginTooOldFail = LastLoginTooOld, ServerTimeOut = ServerTimeSyncIssue,
 		NeverLoggedInFail = NeverLoggedIn, ValidateClientInvalidClientFail = NoClients, ValidateClientRemoteServerFail = NetworkProblems,
 		ForceToLocal = ForcedLocalLogin, FailDid_Not_Pass_Version_Check = IncompatibleVersion,
-		FailDatabaseCorrupt = LocalDatabaseCorrupt, SERIALIZEDFILE_CORRUPTION = LocalDatabaseCorrupt, UserExit = Cancel
+		FailDatabaseCorrupt = LocalDatabaseCorrupt, SERIALIZEDFILE_CORRUPTION = LocalDatabaseCorrupt, UserExit = Cancel,
+		// Names the main program reads for the states above (same values); the last is its own state.
+		LocalLogin = LoginPass, NotLoggedIn = None, FailureSilentMode = FailNoLogin, BackgroundAutoLoadRemote = Cancel,
+		BackgroundAutoLoadLocal = Retry, MultipleSessionsNotAllowed = AlreadyLoggedIn, VersionIsIncompatible = IncompatibleVersion,
+		SDFCorrupted = LocalDatabaseCorrupt, NotAuthenticated = FailInvalidLogin,
+		concurentSessionNoBackgroundSync = FailDisjoint + 1
 	}
 
 	public enum MOTDSupportedApplications
@@ -1352,7 +1357,10 @@ namespace ZALDETIA.CommonLibrary
 		/// <summary>
 		/// UI: Check #123456 
 		/// </summary>
-		Check
+		Check,
+		RefundAsCheck,
+		RefundAsCreditCard,
+		RefundAsFullCreditOnAccount
 	}
 
 	public enum PerformUpdatePKSkipReason

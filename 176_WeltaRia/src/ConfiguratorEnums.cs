@@ -8,5 +8,5 @@ namespace WeltaRia
     /// <summary>
     /// Normal is 0 and is the default when no code has been set.
     /// </summary>
-    public enum ConfiguratorReturnCode { Normal, Cancel, Error, SwitchConfigurators, SwitchConfiguratorsForEdit }
+    public enum ConfiguratorReturnCode { Normal, Cancel, Error, SwitchConfigurators, SwitchConfiguratorsForEdit, Default = Normal }
 }

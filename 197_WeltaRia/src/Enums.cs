@@ -567,6 +567,7 @@ namespace WeltaRia
         Classic, NTypes,
         Answered,
         Best,
+        NotQuestion,
         Dynamic = FreeNumeric,
         Numeric = FreeNumeric,
         Standard = MultiChoiceNumeric,
@@ -1034,7 +1035,11 @@ namespace WeltaRia
         MatchLowerUnit,
         Custom,
         CenterDualMullWithOneWindow,
-        Stacked
+        Stacked,
+        None = NotSet,
+        SideBySide = OneWide,
+        MatchProportions = MatchLowerUnit,
+        CustomAlignment = Custom
     }
     
     public enum StandardSizeRecommendationAwardTypes

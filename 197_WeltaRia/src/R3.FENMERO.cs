@@ -18,7 +18,9 @@ namespace WeltaRia
     public enum FENMEROImportValueTypes
     {
         UseSpecifiedValue = 0,
-        UseSourceValue = 1
+        UseSourceValue = 1,
+        Constant = UseSpecifiedValue,
+        MatchedValue = UseSourceValue
     }
 
     public enum FENMEROImportMatchTypes
@@ -34,14 +36,23 @@ namespace WeltaRia
         Any = 5,
         LessThan = 6,
         GreaterThan = 7,
-        Range = 8
+        Range = 8,
+        Matched = 9,
+        IsIs = Exact,
+        Begins = StartsWith,
+        Ends = EndsWith,
+        Between = Range,
+        DoesNotMatterDoNotCheck = Any
     }
 
     public enum FENMEROImportSpecialOutputValues
     {
         None = 0,
         WindowsetID = 1,
-        NumberWide = 2
+        NumberWide = 2,
+        SetQuestion = None,
+        SetWSID = WindowsetID,
+        SetNumberWide = NumberWide
     }
 
     #endregion

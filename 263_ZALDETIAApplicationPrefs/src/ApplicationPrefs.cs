@@ -30,6 +30,10 @@ namespace ZALDETIA.ApplicationPrefs
         public bool AutomatedPKManagementEnabled { get; set; }
         public int DaysToKeepPK { get; set; }
         public bool HideCustomerPricing { get; set; }
+        /// <summary>The units the user works in (the main program forces it from the configuration).</summary>
+        public ManufacturerMeasurementTypes UserType { get; set; }
+        /// <summary>The language of the user's screens; the invariant culture falls back on the system's.</summary>
+        public System.Globalization.CultureInfo InterfaceCulture { get; set; } = System.Globalization.CultureInfo.InvariantCulture;
 
         /// <summary>
         /// The folder of this machine's copy of the preferences (ending in a separator), set by the application object.

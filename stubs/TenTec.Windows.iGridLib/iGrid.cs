@@ -20,6 +20,7 @@ namespace TenTec.Windows.iGridLib
             Rows = new iGRowCollection(this);
             Cols = new iGColCollection(this);
             Cells = new iGCellCollection(this);
+            Header = new iGHeader(this);
             SelectedRows = new ReadOnlyCollection<iGRow>(m_oSelected);
             SortObject.Grid = this;
             GroupObject.Grid = this;
@@ -42,6 +43,19 @@ namespace TenTec.Windows.iGridLib
         public iGSelectionMode SelectionMode { get; set; }
 
         public void SetCurRow(int rowIndex) { m_iCurRow = rowIndex; }
+        public iGRow CurRow { get { return m_iCurRow < 0 || m_iCurRow >= Rows.Count ? null : Rows[m_iCurRow]; } }
+        public Color BackColorEvenRows { get; set; }
+        public Color BackColorOddRows { get; set; }
+        public iGFrozenArea FrozenArea { get; } = new iGFrozenArea();
+        public iGRowResizeMode RowResizeMode { get; set; }
+        public iGRowSelectionInCellModeTypes RowSelectionInCellMode { get; set; }
+        public int RowTextStartColNear { get; set; }
+        public iGHeader Header { get; }
+        public event iGAfterCommitEditEventHandler AfterCommitEdit;
+        public event iGCellMouseEnterLeaveEventHandler CellMouseEnter;
+        public event iGCellDoubleClickEventHandler CellDoubleClick;
+        public event iGCellClickEventHandler CellClick;
+        public event iGColOrderChangedEventHandler ColOrderChanged;
 
         public bool ReadOnly { get; set; }
         public bool SingleClickEdit { get; set; }
@@ -88,17 +102,39 @@ namespace TenTec.Windows.iGridLib
         protected virtual void OnCellMouseDown(iGCellMouseDownEventArgs e) { }
     }
 
+    /// <summary>The column header: one row of header cells, one a column.</summary>
+    public class iGHeader
+    {
+        private readonly iGrid m_oGrid;
+        private readonly Dictionary<iGCol, iGCell> m_oCells = new Dictionary<iGCol, iGCell>();
+        internal iGHeader(iGrid grid) { m_oGrid = grid; }
+        public int Height { get; set; }
+        public iGCell this[int rowIndex, int colIndex] { get { return GetCell(colIndex); } }
+        public iGHeader Cells { get { return this; } }
+        internal iGCell GetCell(int colIndex)
+        {
+            iGCol col = m_oGrid.Cols[colIndex];
+            iGCell cell;
+            if (!m_oCells.TryGetValue(col, out cell)) m_oCells[col] = cell = new iGCell(null, col);
+            return cell;
+        }
+    }
+
     public class iGCol
     {
-        internal iGCol(string key, object text, int index) { Key = key; Text = text; Index = index; }
+        internal iGCol(string key, object text, int index) { Key = key; Text = text; Index = index; Order = index; }
 
-        public string Key { get; }
+        public bool Visible { get; set; } = true;
+        public iGColHdrStyle ColHdrStyle { get; set; }
+        public int ImageIndex { get; set; } = -1;
+        public int Order { get; set; }
+        public string Key { get; set; }
         public object Text { get; set; }
         public int Index { get; internal set; }
         public bool AllowMoving { get; set; } = true;
         public iGSortType SortType { get; set; }
         public iGSortOrder SortOrder { get; set; }
-        public iGCellStyle CellStyle { get; } = new iGCellStyle();
+        public iGCellStyle CellStyle { get; set; } = new iGCellStyle();
         public object DefaultCellValue { get; set; }
         public int Width { get; set; }
         public int MinWidth { get; set; }
@@ -129,6 +165,21 @@ namespace TenTec.Windows.iGridLib
         }
 
         public bool KeyExists(string key) { return this[key] != null; }
+        public iGCol Add() { return Add(null, null); }
+        public void AddRange(iGColPattern[] patterns)
+        {
+            foreach (iGColPattern p in patterns)
+            {
+                iGCol col = Add(p.Key, p.Text as string, p.Width);
+                col.CellStyle = p.CellStyle;
+                col.ColHdrStyle = p.ColHdrStyle;
+            }
+        }
+        public void RemoveRange(int index, int count)
+        {
+            m_oCols.RemoveRange(index, count);
+            for (int i = index; i < m_oCols.Count; i++) m_oCols[i].Index = i;
+        }
         /// <summary>Sort and group items name columns, so they go with them.</summary>
         public void Clear()
         {
@@ -164,7 +215,8 @@ namespace TenTec.Windows.iGridLib
         public bool Sortable { get; set; } = true;
         public iGRowCellCollection Cells { get; }
         public iGCell RowTextCell { get; }
-        public iGCellStyle CellStyle { get; } = new iGCellStyle();
+        public iGCellStyle CellStyle { get; set; } = new iGCellStyle();
+        public int Height { get; set; }
 
         public bool Selected
         {
@@ -189,13 +241,15 @@ namespace TenTec.Windows.iGridLib
         internal iGrid Grid { get { return m_oGrid; } }
     }
 
-    public class iGRowCellCollection
+    public class iGRowCellCollection : IEnumerable<iGCell>
     {
         private readonly iGRow m_oRow;
         internal iGRowCellCollection(iGRow row) { m_oRow = row; }
 
         public iGCell this[int colIndex] { get { return m_oRow.GetCell(m_oRow.Grid.Cols[colIndex]); } }
         public iGCell this[string colKey] { get { return m_oRow.GetCell(m_oRow.Grid.Cols[colKey]); } }
+        public IEnumerator<iGCell> GetEnumerator() { foreach (iGCol col in m_oRow.Grid.Cols) yield return m_oRow.GetCell(col); }
+        IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }
 
     public class iGRowCollection : IEnumerable<iGRow>
@@ -207,7 +261,13 @@ namespace TenTec.Windows.iGridLib
         public int Count { get { return m_oRows.Count; } }
         public iGRow this[int index] { get { return m_oRows[index]; } }
 
+        public iGRow this[string key] { get { return m_oRows.Find(r => r.Key == key); } }
+        public bool KeyExists(string key) { return this[key] != null; }
         public iGRow Add() { return Insert(m_oRows.Count); }
+        public void RemoveRange(int index, int count)
+        {
+            for (int i = 0; i < count; i++) RemoveAt(index);
+        }
 
         public iGRow Insert(int index)
         {
@@ -271,6 +331,9 @@ namespace TenTec.Windows.iGridLib
         public Font Font { get; set; }
         public iGContentAlignment TextAlign { get; set; }
         public iGCellType Type { get; set; }
+        public iGBool ReadOnly { get; set; }
+        public iGBool Enabled { get; set; }
+        public iGCellStyle Style { get; set; }
 
         public string Text
         {

@@ -28,6 +28,8 @@ namespace Suite.Tests
 
             watcher.Stop();
             Assert.Empty(Directory.GetFiles(dir + "ports/"));
+            // the watcher's alert subscription is the process's: the other tests' alerts must not reach it
+            AutoloaderRemoting.AutoloaderWarningAlert.AlertRecieved -= watcher.AutoloaderWarningAlert_AlertRecieved;
             Directory.Delete(dir, true);
         }
     }

@@ -105,7 +105,8 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
                 AssessmentQuestionMultipleSelectChangeCount = 10038, // number of changes to assessment question of type multiple select
                 VisualizationDrawingButtonSelected = 10039, // visualization drawing button selected in product selection
                 PKCacheWindowsHit = PKCacheWindowHit, PKCacheWindowsMiss = PKCacheWindowMiss, PKCacheGrillesHit = PKCacheGrilleAppHit, PKCacheGrillesMiss = PKCacheGrilleAppMiss,
-                ROOM_DEFAULT_UPDATE = PreferencesUsed
+                ROOM_DEFAULT_UPDATE = PreferencesUsed,
+                GlobalChangePromptRead = GlobalChangesFindAndReplaceUsed, GlobalChangeQuick = GlobalChangesUsed
                 /* DataSchema End */
 	}
 }

@@ -84,6 +84,9 @@ namespace ZALDETIA.CommonLibrary
         Contractor = ManualLineForContractor,
         CatalogPricing = Catalog,
         undefined = NoConfigurator,
-        ConfiguratorVersion1And2 = WindowAndDoor
+        ConfiguratorVersion1And2 = WindowAndDoor,
+        ConfiguratorTypeWindow = WindowAndDoor,
+        Value_Add = ValueAdd,
+        ParadigmConfigurator = WindowAndDoor
     }
 }

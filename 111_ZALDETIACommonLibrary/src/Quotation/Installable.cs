@@ -11,6 +11,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		InstallableAlternate,
 		NotSet,
 		Subcontract,
-		Service
+		Service,
+		Both
 	}
 }

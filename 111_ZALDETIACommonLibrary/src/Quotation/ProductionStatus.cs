@@ -6,6 +6,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		InProduction,
 		Produced,
 		Unlocked = None,
-		Locked = InProduction
+		Locked = InProduction,
+		Dupontized = Produced + 1
 	}
 }

@@ -86,6 +86,16 @@ namespace ZALDETIA.CommonLibrary.Quotation
         QuoteStatusNotYetOrdered = Quote,
         QuoteStatusInProcess = InProcessing,
         QuoteStatusPartiallyComplete = bQSPartial,
-        OpenSaved = 64
+        OpenSaved = 64,
+        Reordered = 65,
+        InProcess = InProcessing,
+        New = NewQuote,
+        PreProcess = 66,
+        ReadyToPrint = 67,
+        TransmissionPending = 68,
+        ManualPending = 69,
+        ReadyForFinalOrder = 70,
+        POPending = 71,
+        PendingSpecialOrderApproval = 72
 	}
 }

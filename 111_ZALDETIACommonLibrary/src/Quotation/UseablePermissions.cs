@@ -8,6 +8,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Valid,
 		NotValidForProductGroup,
 		PricingNotValid,
-		NotValidForStartStopDate
+		NotValidForStartStopDate,
+		FilteredRemove = NotValidForProductGroup,
+		FilteredPrompt = PricingNotValid,
+		Filtered = NotValidForStartStopDate,
+		All = Valid
 	}
 }

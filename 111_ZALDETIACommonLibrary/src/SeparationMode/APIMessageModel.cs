@@ -98,5 +98,6 @@ namespace ZALDETIA.CommonLibrary.SeparationMode
         OnPrem = 1,
         OffPrem = 2,
         Separated = 3,
+        CalnoVio = 4,
     }
 }

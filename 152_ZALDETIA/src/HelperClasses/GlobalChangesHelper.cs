@@ -63,7 +63,7 @@ namespace ZALDETIA.HelperClasses
             if (editedLIM.LineItems.Count > 0)
             {
                 // The first line item's configurator type stands for the whole edited master.
-                ConfiguratorTypes configuratorType = editedLIM.LineItems[0].ConfiguratorType;
+                ConfiguratorTypes configuratorType = ((clsLineItem)editedLIM.LineItems[0]).ConfiguratorType;
                 if (configuratorType == ConfiguratorTypes.Standard)
                 {
                     foreach (clsLineItemMaster lineItemMaster in quote.LineItemMasters)
@@ -131,7 +131,7 @@ namespace ZALDETIA.HelperClasses
                     // if there is a user logged in who is a manufacturer
                     bool hasSpecialOrderUnit = lineItemMaster.HasSpecialOrderUnit();
                     // Only the first line item's approval flag is read for the whole master.
-                    bool specialOrderApprovalIs = lineItemMaster.LineItems[0].SpecialOrderApproval;
+                    bool specialOrderApprovalIs = ((clsLineItem)lineItemMaster.LineItems[0]).SpecialOrderApproval;
                     bool quotePendingSpecialOrderApproval = (quote.Status == QuoteStatus.PendingSpecialOrderApproval);
                     // Eligible when there is no special order unit and the quote is not awaiting
                     // special order approval, or when the unit is not yet approved and either the
@@ -748,7 +748,7 @@ namespace ZALDETIA.HelperClasses
 
             if (lim.LineItems.Count > 0)
             {
-                lineDescription = $"{lineDescription} - {lim.LineItems[0].Description}";
+                lineDescription = $"{lineDescription} - {((clsLineItem)lim.LineItems[0]).Description}";
             }
 
             return lineDescription;

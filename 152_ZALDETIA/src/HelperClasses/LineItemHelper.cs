@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
+using ZALDETIA.CommonLibrary;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary.Quotation;
 
@@ -74,7 +75,7 @@ namespace ZALDETIA.HelperClasses
                     if (child.IsScreen)
                     {
                         var info = appObject.DataAccess.GetConfiguratorClientInfo(quote.ClientID);
-                        childMustBeApproved = info != null && info.ReleaseScreensOption != ScreenRelease.DefaultToShip;
+                        childMustBeApproved = info != null && info.ReleaseScreensOption != ReleaseScreensOption.ImmediateRelease;
                     }
                     if (!childMustBeApproved)
                         child.ShipDate = date;
@@ -91,7 +92,7 @@ namespace ZALDETIA.HelperClasses
         {
             foreach (clsLineItemMaster clsLineItemMaster in quote.LineItemMasters)
             {
-                foreach (var lineItem in clsLineItemMaster.LineItems)
+                foreach (clsLineItem lineItem in clsLineItemMaster.LineItems)
                 {
                     if (lineItem.productionStatus != ProductionStatus.Dupontized
                         && (!useShippingCalendar || lineItem.ManufacturingBranchID == quote.ShippingBranchID)
@@ -167,7 +168,7 @@ namespace ZALDETIA.HelperClasses
                         if (lineItem.LineItems.Any(l => l.IsScreen && l.ShipDate == DateTime.MinValue))
                         {
                             var info = appObject.DataAccess.GetConfiguratorClientInfo(quote.ClientID);
-                            hasNonApprovedScreens = info != null && info.ReleaseScreensOption != ScreenRelease.DefaultToShip;
+                            hasNonApprovedScreens = info != null && info.ReleaseScreensOption != ReleaseScreensOption.ImmediateRelease;
                         }
                         // The flag tells the recursive setter that undated screens must wait for
                         // client release.

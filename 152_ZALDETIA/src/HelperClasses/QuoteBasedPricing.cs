@@ -533,12 +533,12 @@ namespace ZALDETIA.HelperClasses
 							bool isMarkupPctWithinRange = true;
 							bool isMarkupAmtWithinRange = true;
 
-							IDataAccess dataAccess = appObject.DataAccess;
+							ZALDETIA.IDataAccess.IDataAccess dataAccess = appObject.DataAccess;
 							clsPreferencesList PreferenceList = dataAccess.GetQuotePreferences(quote.QuotationID, true);
 
-							isMarkupAmtWithinRange = PricingShared.CheckMarginAmtRange(quote.ClientID, quote.TwoStepCompanyID, (float)oSetupCharge.MarkupAmt, ref NewMarkupAmtMinValue, ref NewMarkupAmtMaxValue, dataAccess);
+							isMarkupAmtWithinRange = PricingShared.CheckMarginAmtRange(quote.ClientID, quote.TwoStepCompanyID, (float)oSetupCharge.MarkupAmt, out NewMarkupAmtMinValue, out NewMarkupAmtMaxValue, dataAccess);
 
-							isMarkupPctWithinRange = PricingShared.CheckMarginPctRange(quote.ClientID, quote.TwoStepCompanyID, (float)oSetupCharge.MarkupPct, ref NewMarkupPctMinValue, ref NewMarkupPctMaxValue, dataAccess);
+							isMarkupPctWithinRange = PricingShared.CheckMarginPctRange(quote.ClientID, quote.TwoStepCompanyID, (float)oSetupCharge.MarkupPct, out NewMarkupPctMinValue, out NewMarkupPctMaxValue, dataAccess);
 
 							Pricing.SetMarginPreferences(quote, oSetupCharge, NewMarkupAmtMinValue, NewMarkupAmtMaxValue, NewMarkupPctMinValue, NewMarkupPctMaxValue, isMarkupPctWithinRange, isMarkupAmtWithinRange, PreferenceList);
                             

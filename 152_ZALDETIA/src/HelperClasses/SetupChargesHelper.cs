@@ -120,8 +120,8 @@ namespace ZALDETIA.HelperClasses
       ZALDETIA.CommonLibrary.Preferences.clsPreferencesList prefList = appObject.DataAccess.GetQuotePreferences(quote.QuotationID, true);
 
       //Check the Markup Amt and Markup% Ranges
-      allowMarginAmt = WeltaRia.PricingShared.CheckMarginAmtRange(quote.ClientID, quote.TwoStepCompanyID, Convert.ToSingle(sc.MarkupAmt), ref markupAmtMinPref, ref markupAmtMaxPref, appObject.DataAccess);
-      allowMarginPct = WeltaRia.PricingShared.CheckMarginPctRange(quote.ClientID, quote.TwoStepCompanyID, Convert.ToSingle(sc.MarkupPct), ref markupPctMinPref, ref markupPctMaxPref, appObject.DataAccess);
+      allowMarginAmt = WeltaRia.PricingShared.CheckMarginAmtRange(quote.ClientID, quote.TwoStepCompanyID, Convert.ToSingle(sc.MarkupAmt), out markupAmtMinPref, out markupAmtMaxPref, appObject.DataAccess);
+      allowMarginPct = WeltaRia.PricingShared.CheckMarginPctRange(quote.ClientID, quote.TwoStepCompanyID, Convert.ToSingle(sc.MarkupPct), out markupPctMinPref, out markupPctMaxPref, appObject.DataAccess);
 
       Pricing.SetMarginPreferences(quote, sc, markupAmtMinPref, markupAmtMaxPref, markupPctMinPref, markupPctMaxPref, allowMarginPct, allowMarginAmt, prefList);
     }

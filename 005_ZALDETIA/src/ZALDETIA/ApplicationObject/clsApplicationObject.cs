@@ -119,6 +119,7 @@ namespace ZALDETIA.ApplicationObject
 
 		public clsApplicationObject(ApplicationObjectCreationParams parameters)
 		{
+			this.SkipLocalDataAccessInitialization = parameters.SkipLocalDataAccessInitialization;
 			if (!parameters.SkipInitialization)
 			{
 				this.Initialize(parameters);
@@ -208,6 +209,9 @@ namespace ZALDETIA.ApplicationObject
 			this.m_oLocalSyncThreadOptions = LocalSynchronizationThreadOptions;
 		}
 
+		/// <summary>Whether the local data access was left uncreated at start (a terminal session on the shared application folder).</summary>
+		public bool SkipLocalDataAccessInitialization { get; private set; }
+
 		public void InitializeAfterTerminalServicesStartup()
 		{
 			this.LocalDataAccess = this.CreateLocalDataAccess();
@@ -268,6 +272,15 @@ namespace ZALDETIA.ApplicationObject
 		public void CreateRemoteDataAccessSQL(bool neverUseRemoting)
 		{
 			CreateRemoteDataAccessSQL(neverUseRemoting, true, false, null);
+		}
+
+		/// <summary>
+		/// Creates the remote data access SQL module for a login made without a screen (the launcher's sync of the internal users):
+		/// with actOnLoginWebservice a remote connection that can't be made throws instead of popping up a message.
+		/// </summary>
+		public void CreateRemoteDataAccessSQL(bool actOnLoginWebservice, clsUser authenticationUser = null)
+		{
+			CreateRemoteDataAccessSQL(false, !actOnLoginWebservice, actOnLoginWebservice, authenticationUser);
 		}
 
 		/// <summary>
