@@ -1,5 +1,4 @@
 using WeltaRia.Data;
-using PricingEngine;
 using System;
 using System.Collections.Generic;
 

@@ -4,34 +4,17 @@ using System.Collections;
 using System.Text;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.ZALDETIALogging;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.ConfigurationDAO;
-using ZALDETIA.DataAccess;
 using WeltaRia.Data;
-using WeltaRia.DataInterface;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.PKError;
 using ZALDETIA.User;
-using ZALDETIA.CommonLibrary.Logging;
-using ZALDETIA.WindowClassLibrary;
 using DorroTo.RenderControl;
-using DorroTo.RenderControl.DataObjects;
 using WeltaRia.BusinessLogic.Resources;
-using WeltaRia.Reporting;
-using WeltaRia.Logging;
-using WeltaRia.DataInterface.StockUnitDAO;
-using WeltaRia.ClassLibrary;
 using DorroTo.RenderControl.Primes;
 using WeltaRia.CommonQAManagement;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Exceptions;
 using System.Runtime.CompilerServices;
-using Question = ZALDETIA.WindowClassLibrary.Question;
-using ConfiguratorDataAccessInterface;
-using ConfiguratorDataAccess;
-using ConfigurationDataAccess;
-using ConfigurationDataAccess.CrossBrand;
 using System.Windows; //PB-35595
 
 namespace WeltaRia.BusinessLogic

@@ -7,32 +7,17 @@ using System.Text;
 using System.Windows;
 
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.ZALDETIALogging;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Exceptions;
-using ZALDETIA.CommonLibrary.GlobalChangeTest;
 using ZALDETIA.CommonLibrary.PerformanceData;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonQAManagement;
-using ZALDETIA.ConfigurationDAO;
 using DorroTo.RenderControl;
-using DorroTo.RenderControl.DataObjects;
 using DorroTo.RenderControl.Primes;
-using ZALDETIA.DataAccess;
 using WeltaRia.BusinessLogic.Resources;
 using WeltaRia.Data;
-using WeltaRia.DataInterface;
-using WeltaRia.DataInterface.StockUnitDAO;
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.Reporting;
 using ZALDETIA.PKError;
 using ZALDETIA.User;
-using ZALDETIA.WindowClassLibrary;
-using ConfiguratorDataAccessInterface;
-using ConfiguratorDataAccess;
 using System.Runtime.InteropServices;
-using ConfiguratorDataAccess.Remote;
-using ConfigurationDataAccess.CrossBrand;
 
 namespace WeltaRia.BusinessLogic
 {

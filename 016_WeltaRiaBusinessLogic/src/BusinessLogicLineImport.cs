@@ -77,7 +77,7 @@ namespace WeltaRia.BusinessLogic
                 {
                     FENMEROImportMulling mull = new FENMEROImportMulling();
                     mull.TargetIDs.AddRange(mullLoc.TargetMullIDs);
-                    mull.TargetSide = mullLoc.TargetMullLocation;
+                    mull.TargetSide = (MullingSides)mullLoc.TargetMullLocation;
 
                     wsi.Mulling.Add(mull);
                 }

@@ -1,23 +1,6 @@
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.ConfiguratorReports;
-using ZALDETIA.CommonLibrary.ConfiguratorXmlModels;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.ConfigurationLibrary;
-using ZALDETIA.ConfiguratorEventsAPI;
-using ZALDETIA.DataAccess;
-using ZALDETIA.DocumentLibrary.VolumeCost.Parsing;
-using WeltaRia.ApplicationConfiguration;
-using WeltaRia.ApplicationObject;
 using WeltaRia.BusinessLogic.Resources;
-using WeltaRia.BusinessLogic.Profile;
-using WeltaRia.Configurator;
-using ZALDETIA.Security.CrmLicenseDataAccess;
-using ZALDETIA.Services.Data.Helpers;
-using ZALDETIA.Services.Data.OrderManagement;
-using Devart.Data.Oracle;
-using Infragistics.Win;
-using Infragistics.Win.UltraWinGrid;
-using Interface;
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -26,23 +9,7 @@ using System.Text;
 using System.Timers;
 using System.Xml.Serialization;
 using static System.Windows.Forms.LinkLabel;
-using WeltaRia.BusinessLogic.Profile.SchemaData;
-using static ZALDETIA.Services.Data.OrderManagement.OrderManifestInformation;
-using RenderControl;
-using RenderControl.Element;
-using ZALDETIA.DataAccess.PartsLibraryDataAccess;
-using ZALDETIA.Services.BuildingBlocks;
-using Infragistics.Documents.Excel;
-using WindowClassLibrary;
-using AProgrammingPoints.APPServiceModels;
-using ZALDETIA.AProgramming.Services.PublicModels.PPRequestModels;
-using AProgrammingPoints.APPServiceModels.ClientServiceParams;
-using ZALDETIA.AProgramming.Services.PublicModels.PPResultModels;
-using ZALDETIA.AProgramming.Services.DataAccess;
-using C1.WPF.FlexGrid;
-using IConfigurator.Core.Library.Utilities;
 using WeltaRia.BusinessLogic;
-using LogManager;
 
 namespace WeltaRia.BusinessLogic
 {

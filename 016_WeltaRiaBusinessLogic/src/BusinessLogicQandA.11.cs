@@ -8,9 +8,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Preferences;
 using WeltaRia.BusinessLogic.Resources;
 using WeltaRia.CommonQAManagement;
-using WeltaRia.GeneralClassLibrary;
-using WeltaRia.GeneralClassLibrary.Mulls;
-using WeltaRia.GeneralClassLibrary.QandA;
 
 #endregion
 

@@ -4,24 +4,8 @@ using System.Collections.Generic;
 using System.Linq;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Constants;
-using ZALDETIA.CommonLibrary.Interfaces.DataAccess;
-using ZALDETIA.CommonLibrary.Utilities;
-using ZALDETIA.CommonObjects.Interfaces;
-using ZALDETIA.Configurator.App.GlassSizing;
-using ZALDETIA.Configurator.App.GlassSizing.Data;
-using WeltaRia.BusinessLogic.ChildCoverings;
-using WeltaRia.BusinessLogic.CustomConfigurations;
 using WeltaRia.BusinessLogic.Resources;
-using WeltaRia.BusinessLogic.Structures;
 using WeltaRia.Data;
-using WeltaRia.Data.OrderListing;
-using WeltaRia.Data.Resource;
-using WeltaRia.Data.StockUnitDataAccessInterfaces;
-using WeltaRia.Data.WallAttachments;
-using WeltaRia.DataAccess;
-using WeltaRia.DataAccess.Abstractions;
-using WeltaRia.DataAccess.Metadata;
-using WeltaRia.DataAccess.StockUnitDataAccess;
 using ZALDETIA.User;
 
 namespace WeltaRia.BusinessLogic

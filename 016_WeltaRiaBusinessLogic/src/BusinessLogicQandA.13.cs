@@ -3,22 +3,8 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Linq;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Authoring;
-using ZALDETIA.CommonLibrary.Authoring.Rendering;
 using WeltaRia.BusinessLogic;
 using WeltaRia.BusinessLogic.Resources;
-using WeltaRia.BusinessLogic.Rendering;
-using WeltaRia.QuestionEngines;
-using ZALDETIA.CommonLibrary.Authoring.ConfiguratorDISTypes;
-using WeltaRia.BusinessLogic.Extensions;
-using ZALDETIA.PartsClassLibrary;
-using ZALDETIA.PartsClassLibrary.ComponentsPublic;
-using ZALDETIA.PartsClassLibrary.OptionClass;
-using WeltaRia.DataAccessInterface;
-using WeltaRia.DataAccessInterface.CoreLibrary;
-using SpacerTQ = WeltaRia.DataAccessInterface.CoreLibrary.SpacerTQ;
-using SpacerTQList = WeltaRia.DataAccessInterface.CoreLibrary.SpacerTQList;
-using TpsOption = WeltaRia.BusinessLogic.TpsOption;
 
 
 namespace WeltaRia.BusinessLogic

@@ -2,19 +2,8 @@ using System;
 using System.Collections;
 using System.Collections.Generic;
 using ZALDETIA.CommonLibrary;
-using WeltaRia.Application;
-using WeltaRia.Application.Properties;
-using WeltaRia.BusinessLogic.RuleEngine;
 using WeltaRia.BusinessLogic.Resources;
-using WeltaRia.BusinessLogicInterface;
-using WeltaRia.Configurations;
 using WeltaRia.CommonQAManagement;
-using WeltaRia.DataAccess;
-using WeltaRia.DataAccessInterface;
-using WeltaRia.PartsDataAccessInterface;
-using WeltaRia.GlassManager;
-using WeltaRia.DebugTools;
-using WeltaRia.IConfigurator;
 using System.IO.Compression;
 
 namespace WeltaRia.BusinessLogic

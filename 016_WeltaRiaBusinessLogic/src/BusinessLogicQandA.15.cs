@@ -4,19 +4,9 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Controls;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.COM;
 using ZALDETIA.CommonLibrary.Preferences;
-using WeltaRia.AppConfiguration;
 using WeltaRia.BusinessLogic.Resources;
-using WeltaRia.CommonLibrary;
 using WeltaRia.CommonQAManagement;
-using WeltaRia.DecisionEngine;
-using WeltaRia.Interrogator;
-using WeltaRia.PKError;
-using WeltaRia.Winforms.Utilities;
-using ZALDETIA.ProductionManagement.ConfigurationDataAccess.Interfaces;
-using PartsClassLibrary;
-using Dimension = WeltaRia.CommonLibrary.Dimension;
 
 namespace WeltaRia.BusinessLogic
 {

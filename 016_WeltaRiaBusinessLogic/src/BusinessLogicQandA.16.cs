@@ -10,7 +10,6 @@ using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Diagnostics;
 using System.Linq;
-using DataAccessInterface;
 
 namespace WeltaRia.BusinessLogic {
 	/// <summary>

@@ -6,7 +6,7 @@ using ZALDETIA.CommonLibrary.PerformanceData;
 using WeltaRia.Data;
 namespace WeltaRia.BusinessLogic
 {
-    public class BusinessLogicQandA
+    public partial class BusinessLogicQandA
     {
         #region Static Methods
         /// <summary>

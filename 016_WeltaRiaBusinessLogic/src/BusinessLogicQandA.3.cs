@@ -1,13 +1,6 @@
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.PerformanceData;
-using WeltaRia.BusinessLogic.Properties;
 using WeltaRia.BusinessLogic.Resources;
-using WeltaRia.BusinessObjects;
-using WeltaRia.CommonLibrary;
-using WeltaRia.CommonLibrary.Exceptions;
-using WeltaRia.CommonLibrary.Localization;
-using WeltaRia.CommonLibrary.Questions;
-using WeltaRia.CommonLibrary.Standards;
 using WeltaRia.CommonQAManagement;
 
 namespace WeltaRia.BusinessLogic

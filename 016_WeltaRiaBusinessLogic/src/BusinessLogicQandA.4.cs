@@ -5,12 +5,8 @@ namespace WeltaRia.BusinessLogic
     using System.Collections.Generic;
     
     using ZALDETIA.CommonLibrary;
-    using ZALDETIA.PartsClassLibrary;
     using WeltaRia.Data;
-    using WeltaRia.Data.StockLightRuleList;
 	using WeltaRia.CommonQAManagement;
-    using ZALDETIA.WindowClassLibrary;
-    using CommonConfiguration = WeltaRiaAppConfig.CommonConfiguration;
     using System.Linq;
 
     public partial class BusinessLogicQandA

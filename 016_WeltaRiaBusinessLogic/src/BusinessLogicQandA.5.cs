@@ -5,9 +5,7 @@ using System.Diagnostics;
 using System.Linq;
 
 using ZALDETIA.CommonLibrary;
-using WeltaRia.AppConfiguration;
 using WeltaRia.Data;
-using WeltaRia.LogUtility;
 
 
 namespace WeltaRia.BusinessLogic

@@ -7,9 +7,6 @@ using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
 using WeltaRia.BusinessLogic.Resources;
-using WeltaRia.CommonLibrary;
-using WeltaRia.CommonLibrary.ComponentModel;
-using WeltaRia.DataAccess.Common;
 
 namespace WeltaRia.BusinessLogic
 {

@@ -10,26 +10,9 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Security;
-using ZALDETIA.CommonLibrary.Utility;
-using WeltaRia.BusinessLogic.DataAccess;
-using WeltaRia.BusinessLogic.Enums;
 using WeltaRia.BusinessLogic.Resources;
-using WeltaRia.BusinessLogic.WebTheme;
-using WeltaRia.BusinessLogic.WindowClasses;
-using WeltaRia.BusinessLogic.WindowGroupPricing;
 using WeltaRia.CommonQAManagement;
-using WeltaRia.CommonQAManagement.DataObjects;
 using WeltaRia.Data;
-using WeltaRia.Data.Dictionaries;
-using WeltaRia.Data.Enums;
-using WeltaRia.Data.ProductTree;
-using WeltaRia.Data.Quotation;
-using WeltaRia.Data.SeriesCertification;
-using WeltaRia.Data.WindowGroupCore;
-using WeltaRia.DataAccess.Models;
-using ZALDETIA.WebServices.Common;
-using ZALDETIA.WebServices.Common.Certifications;
-using ZALDETIA.WebServices.Common.Certifications.Models;
 
 namespace WeltaRia.BusinessLogic
 {

@@ -6,32 +6,10 @@ using System.Diagnostics.CodeAnalysis;
 using System.Linq;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.AssertionManagement;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.CommonLibrary.StringPrint;
-using ZALDETIA.CommonLibrary.UserAppManagement;
-using ZALDETIA.CommonLibrary.UserAppManagement.EquationManagement;
-using ZALDETIA.LogUtility;
-using WeltaRia.BusinessLogic.CEO;
-using WeltaRia.BusinessLogic.Clc;
-using WeltaRia.BusinessLogic.DimensionLessFolder;
-using WeltaRia.BusinessLogic.Exceptions;
-using WeltaRia.BusinessLogic.Loggers;
-using WeltaRia.BusinessLogic.Pricing;
-using WeltaRia.BusinessLogic.PriceUtility;
-using WeltaRia.BusinessLogic.Properties;
 using WeltaRia.BusinessLogic.Resources;
-using WeltaRia.BusinessLogic.UnitManagement;
-using WeltaRia.BusinessLogic.Utilities;
-using WeltaRia.BusinessLogic.WindowGroups;
 using WeltaRia.CommonQAManagement;
-using WeltaRia.DataAccess;
-using WeltaRia.DataAccess.Access;
-using WeltaRia.DataAccess.PropertyDictionary;
-using WeltaRia.UserManagement;
-using ZALDETIA.Services.Shared.DataAccessInterface;
 using System.ComponentModel.Design.Serialization;
-using WeltaRia.DataAccess.Pricing;
 
 namespace WeltaRia.BusinessLogic {
     /// <summary>

@@ -6,8 +6,6 @@ using System.Runtime.InteropServices;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.PerformanceData;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.DataLayer.WindowConfigurationService;
-using ZALDETIA.LogUtility;
 using Image = System.Drawing.Image;
 using Size = System.Drawing.Size;
 

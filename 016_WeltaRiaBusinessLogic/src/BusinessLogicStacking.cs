@@ -6,8 +6,6 @@ using ZALDETIA.CommonLibrary;
 using WeltaRia.BusinessLogic.Resources;
 using DorroTo.RenderControl;
 using DorroTo.RenderControl.Primes;
-using ZALDETIA.WindowClassLibrary;
-using ZALDETIA.WindowClassLibrary.Profiles;
 
 namespace WeltaRia.BusinessLogic
 {

@@ -1,15 +1,10 @@
 using System;
 using System.Text.RegularExpressions;
 
-using ZALDETIA.DataAccess;
-using ZALDETIA.ClassLibrary;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.DataAccessLibrary;
 using ZALDETIA.ApplicationObject;
 using WeltaRia.BusinessLogic.Resources;
-using ZALDETIA.PartsClassLibrary;
-using ZALDETIA.DataAccessInterface;
 using ZALDETIA.CommonLibrary.PerformanceData;
 
 namespace WeltaRia.BusinessLogic

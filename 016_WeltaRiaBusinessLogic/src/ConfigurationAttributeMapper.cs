@@ -1,8 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using ZALDETIA.Services;
-using WeltaRia.DataAccessInterface.DataAccess;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.BusinessLogic;
 

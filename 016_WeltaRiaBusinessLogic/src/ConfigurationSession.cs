@@ -1,10 +1,9 @@
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic;
+using static ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.BusinessLogic.SavedState;
 using WeltaRia.Data;
-using ZALDETIA.Parts;
 using ZALDETIA.PartsConfigurator;
 using ZALDETIA.User;
 using System;

@@ -6,6 +6,7 @@ using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.Data;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.PartsConfigurator;
+using PartsConfigurator = ZALDETIA.PartsConfigurator;
 using ZALDETIA.User;
 using System;
 

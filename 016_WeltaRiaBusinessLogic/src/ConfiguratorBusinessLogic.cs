@@ -1,14 +1,7 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
-using ZALDETIA.Services.DataAccess;
-using ZALDETIA.Services.Data;
 using ZALDETIA.CommonLibrary;
-using WinDimension = ZALDETIA.Labeling.DataAccess.WinDimension;
-using Question = ZALDETIA.Services.Data.Question;
-using SymbolTranslation = ZALDETIA.Services.Data.SymbolTranslation;
-using ProductSet = ZALDETIA.Services.Data.ProductSet;
-using Product = ZALDETIA.Services.Data.Product;
 
 namespace WeltaRia.BusinessLogic
 {

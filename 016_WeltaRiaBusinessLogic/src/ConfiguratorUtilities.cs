@@ -4,13 +4,9 @@ using System.Text;
 
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.ClassLibrary;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.PerformanceData;
-using ZALDETIA.DataAccess;
 using WeltaRia.BusinessLogic.Resources;
-using ZALDETIA.PartsClassLibrary;
-using ZALDETIA.Services.ACost;
 
 namespace WeltaRia.BusinessLogic
 {

@@ -1,15 +1,10 @@
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.cgVA;
-using ZALDETIA.CommonLibrary.Configurator;
-using ZALDETIA.CommonLibrary.ExtraFieldMappings;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.PerformanceData;
 using ZALDETIA.CommonLibrary.ProductGroups;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.VSA;
 using DorroTo.RenderControl.Primes;
 using WeltaRia.Data;
-using WeltaRiaAppConfig;
 using ZALDETIA.PKError;
 using System;
 using System.Collections;

@@ -5,9 +5,7 @@ using ZALDETIA.CommonLibrary;
 using WeltaRia.Data;
 using ZALDETIA.User;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Quote;
 using ZALDETIA.CommonLibrary.Preferences;
-using WeltaRia.WindowClassLibrary;
 
 namespace WeltaRia.BusinessLogic
 {

@@ -6,34 +6,16 @@ namespace WeltaRia.BusinessLogic {
 	using System.Xml.Serialization;
 	using System.Globalization;
 
-	using ZALDETIA.Data;
-	using ZALDETIA.Data.Interface;
 	using WeltaRia.Data;
-	using WeltaRia.Data.Interface;
 	using WeltaRia.Log;
 	using WeltaRia.BusinessLogic;
 
 	using ZALDETIA.CommonLibrary;
 	using ZALDETIA.CommonLibrary.Quotation;
-	using ZALDETIA.CommonLibrary.Policies;
-	using ZALDETIA.PartsClassLibrary;
 
-	using ZALDETIA.ProductsCommon;
-	using ZALDETIA.Products;
 
-	using ZALDETIA.ESClasses;
 
-	using ZALDETIA.ApplicationObjects;
-	using WeltaRia.ApplicationObjects;
-	using ZALDETIA.Configurator.Interface;
-	using WeltaRiaAppConfig;
 	using ZALDETIA.ApplicationConfiguration;
-	using ZALDETIA.WebServicesCommon;
-	using ZALDETIA.PropPersonaEngine;
-	using PropPersona = ZALDETIA.PropPersonaEngine.PropPersona;
-	using ZALDETIA.OptimizationEngine;
-	using PSS = WeltaRia.BusinessLogic.PSS;
-	using ZALDETIA.CheckPricing;
 
 	/// <summary>
 	/// Convertor takes clsLineItemMaster on objects to ??? as on objects and back again

@@ -4,39 +4,9 @@ namespace WeltaRia.BusinessLogic
 	using System.Collections.Generic;
 	using System.Linq;
 	using ZALDETIA.CommonLibrary;
-	using ZALDETIA.DataAccess;
-	using ZALDETIA.CommonLibrary.Abstractions.UnitConfigurators;
-	using ZALDETIA.CommonLibrary.License;
-	using ZALDETIA.CommonLibrary.Location;
 	using ZALDETIA.CommonLibrary.NameValue;
-	using ZALDETIA.CommonLibrary.Pricing;
-	using ZALDETIA.CommonLibrary.Programming.Generic;
+	using static ZALDETIA.CommonLibrary.Pricing;
 	using ZALDETIA.CommonLibrary.Quotation;
-	using ZALDETIA.CommonLibrary.Service;
-	using ZALDETIA.CommonLibrary.SystemLogging;
-	using ZALDETIA.CommonLibrary.TaxService;
-	using ZALDETIA.CommonLibrary.Utility;
-	using ZALDETIA.ProgrammingPoints.Common.Abstractions;
-	using ZALDETIA.Services.PK;
-	using ZALDETIA.Services.Programming.Private;
-	using ZALDETIA.WebConfigurator.Business.Abstraction;
-	using ZALDETIA.WebConfigurator.Client.Abstraction;
-	using ZALDETIA.WebConfigurator.Client.Integration;
-	using ZALDETIA.WebConfigurator.Client.Integration.Adapters;
-	using ZALDETIA.WebConfigurator.DataAccess.Interfaces;
-	using WindowsPresentation.Controls;
-	using WindowClassLibrary;
-	using ZALDETIA.Services;
-	using CommonLibrary.Pricing.Interfaces;
-	using Interface;
-	using PriceChange;
-	using Programming.Common.Abstractions.Abstractions;
-	using Programming.Common.Abstractions.Constants;
-	using Services.Common.Abstractions;
-	using Utilities.Common.Abstractions.Persistent;
-	using WebConfigurator.Client.Integration.Common.Abstractions;
-	using WebConfigurator.Client.Integration.Common.Contracts.Application;
-	using WebConfigurator.Client.Integration.Common.Contracts.UserSettings;
 
 	public partial class Convertor
 	{

@@ -10,15 +10,9 @@ namespace WeltaRia.BusinessLogic
 
     using ZALDETIA.ApplicationConfiguration;
     using ZALDETIA.CommonLibrary;
-    using ZALDETIA.CommonLibrary.CabinetDriver;
-    using ZALDETIA.CommonLibrary.ConfiguratorOptionInformation;
     using ZALDETIA.CommonLibrary.PerformanceData;
     using ZALDETIA.CommonLibrary.Quotation;
-    using ZALDETIA.CommonLibrary.Uplift;
-    using ZALDETIA.LogUtility;
     using WeltaRia.Data;
-    using ZALDETIA.SharedLibrary.ApplicationObject.TouchPlusCommon.Configurator;
-    using ZALDETIA.WindowClassLibrary;
 
     public partial class Convertor
     {

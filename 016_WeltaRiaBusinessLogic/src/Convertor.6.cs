@@ -4,7 +4,6 @@ using System.Collections.Generic;
 using System.Linq;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.General;
 using DorroTo.RenderControl;
 using DorroTo.RenderControl.Primes;
 using WeltaRia;

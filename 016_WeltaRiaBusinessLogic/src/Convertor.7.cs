@@ -5,10 +5,8 @@ using System.Windows.Forms;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.DataAccess;
 using ZALDETIA.UserManagement;
 using ZALDETIA.CommonLibrary.PerformanceData;
-using ZALDETIA.WindowClassLibrary;
 
 namespace WeltaRia.BusinessLogic
 {

@@ -4,13 +4,9 @@ using System.Xml;
 using System.Globalization;
 using System.Windows.Forms;
 
-using ZALDETIA.Data;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.StockUnits;
 using WeltaRia.Data;
-using WeltaRia.XMLCommand;
-using ZALDETIA.WindowClassLibrary;
-using ZALDETIA.AProgrammingPoints;
 using ZALDETIA.CommonLibrary.NameValue;
 
 namespace WeltaRia.BusinessLogic {

@@ -6,13 +6,8 @@ using System.Windows.Forms;
 using System.Xml;
 using System.Xml.Serialization;
 
-using ACommonRev3;
 
-using IConfigurator;
 
-using DataAccess;
-using DataAccessInterface;
-using Configuration;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;

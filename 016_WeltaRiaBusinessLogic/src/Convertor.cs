@@ -11,21 +11,10 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.StockUnits;
-using DorroTo.RenderControl.Named_Engines;
 using DorroTo.RenderControl.Primes;
-using ZALDETIA.Langauge;
-using ZALDETIA.Logs;
 using WeltaRia.BusinessLogic;
-using WeltaRia.BusinessLogic.Quote;
-using ZALDETIA.ParlogicsPlus.BusinessLogic.Quote;
 using WeltaRia.Data;
-using WeltaRia.Data.StoredProcedures;
 
-using WeltaRia.BusinessLogic.Configurator;
-using WeltaRia.BusinessLogic.Configurator.MasterLineItem;
-using WeltaRia.BusinessLogic.DTO;
-using WeltaRia.BusinessLogic.PurchasingServices;
-using WeltaRia.BusinessLogic.WebServicesCommon;
 
 namespace WeltaRia.BusinessLogic
 {

@@ -1,5 +1,4 @@
 using WeltaRia.CommonQAManagement;
-using ZALDETIA.DataServices;
 using System;
 using System.Collections.Generic;
 using ZALDETIA.User;

@@ -3,8 +3,6 @@ namespace WeltaRia.BusinessLogic {
     using System.Collections.Generic;
     using System.Linq;
     using WeltaRia.Data;
-    using WeltaRia.Configurator;
-    using CommonLibrary.Extensions;
 
     /// <summary>
     /// Groups the tiles that share one CombinedId, one per brand. The first tile added supplies

@@ -1,7 +1,5 @@
 namespace WeltaRia.BusinessLogic {
-    using WeltaRia.Configurator;
     using WeltaRia.Data;
-    using CommonLibrary.Extensions;
     using System;
     using System.Collections.Generic;
     using System.Linq;

@@ -3,12 +3,8 @@ using System.Collections.Concurrent;
 using System.Windows.Forms;
 
 
-using WeltaRia.DataAccessInterface;
-using WeltaRia.PartsClassLibrary;
-using WeltaRia.CommonLibrary;
 
 
-using ZALDETIA.Services;
 using System.Data.Common;
 
 namespace WeltaRia.BusinessLogic

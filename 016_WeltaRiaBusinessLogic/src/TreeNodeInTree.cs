@@ -4,11 +4,7 @@ using System.IO;
 using System.Windows;
 using System.Windows.Controls;
 
-using WeltaRia.CommonLibrary;
-using WeltaRia.DataAccessInterface;
 using WeltaRia.Data;
-using WeltaRia.PartsClassLibrary;
-using ZALDETIA.Services;
 
 namespace WeltaRia.BusinessLogic
 {

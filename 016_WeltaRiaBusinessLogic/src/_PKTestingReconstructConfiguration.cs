@@ -1,8 +1,6 @@
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.ObjectLibrary;
-using WeltaRia.DataAccess;
 using System;
 using System.Collections.Generic;
 namespace WeltaRia.BusinessLogic

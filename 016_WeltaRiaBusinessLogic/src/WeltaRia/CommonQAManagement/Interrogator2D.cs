@@ -3,7 +3,6 @@ using System.Collections;
 using System.Runtime.Remoting;
 using System.Collections.Generic;
 using WeltaRia;
-using WeltaRia.RenderingControl;
 
 namespace WeltaRia.CommonQAManagement
 {
