@@ -1,7 +1,6 @@
 using System;
 using System.Windows.Forms;
 using ZALDETIA.TrackingShared;
-using ZALDETIA.TrackingSharedClassLibrary;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.Tracking;
 using ZALDETIA.ApplicationObject;

@@ -3,26 +3,18 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using System.Xml;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.BaseBusinessObject;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.ApplicationQueryInterface;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.ExceptionsLogging;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Quotation.ExternalProgram;
 using ZALDETIA.CommonLibrary.StockUnits;
 using ZALDETIA.CommonLibrary.UI;
-using ZALDETIA.CommonLibrary.Wrappers;
 using ZALDETIA.IDataAccess;
 using WeltaRia;
-using WeltaRia.Communications;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.WebCommon;
-using WeltaRia.WebServices.Client;
 using ZALDETIA.User;
-using ZALDETIA.WebProgramming;
 namespace ZALDETIA.CallOldParadigm
 {
     #region clsCallConfigurator Class

@@ -2,10 +2,8 @@ using System;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.PerformanceData;
-using ZALDETIA.CommonLibrary.InSite;
 using ZALDETIA.ApplicationObject;
 using WeltaRia.ProgrammingPoints;
-using ZALDETIA.CommonLibrary.Network;
 
 namespace ZALDETIA.CallOldParadigm
 {

@@ -11,7 +11,6 @@ using ZALDETIA.IDataAccess;
 using WeltaRia;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia.WebCommon;
-using ZALDETIA.CommonLibrary.ItemMasterSettings;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.Preferences;
 

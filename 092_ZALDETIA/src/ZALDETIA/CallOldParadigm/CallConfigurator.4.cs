@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using System.Collections.Generic;
 using System.Security.Principal;
 
-using ConfiguratorApplicationIDParams = ZALDETIA.CommonLibrary.ConfiguratorApplicationIDParams;
 
 #region WinApp Specific
 
@@ -17,9 +16,6 @@ using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.ConfiguratorAndEditor;
 using WeltaRia;
-using WeltaRia.AssessmentMatching;
-using WeltaRia.AssessmentMatching.Commands;
-using WeltaRia.PKConfigurators;
 using WeltaRia.WebCommon;
 
 using CallParadigmResources;

@@ -4,25 +4,16 @@ using System.Collections.Generic;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.LocalDataAccess;
 using WeltaRia;
-using ZALDETIA.CommonLibrary.ClientSettingsAndPreferences;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.WSMD;
-using ZALDETIA.IConfiguratorAndEditor;
 using ZALDETIA.ApplicationConfiguration;
 using System.Xml;
-using ZALDETIA.CommonLibrary.ConfiguratorWorkbench;
-using ZALDETIA.CommonLibrary.CaseLotConversion;
 using System.Linq;
 using ZALDETIA.CommonLibrary.NameValue;
-using WeltaRia.Extensibility;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.PKConformanceRules;
-using ZALDETIA.CommonLibrary.TransactionRecorder;
-using WeltaRia.PerformanceMonitoring;
 using WeltaRia.WebCommon;
 
 using ZALDETIA.CommonLibrary.ConfiguratorAndEditor;
-using static ZALDETIA.CallOldParadigm.TimedUpdatePKGetLatestMethodCache;
 
 namespace ZALDETIA.CallOldParadigm
 {

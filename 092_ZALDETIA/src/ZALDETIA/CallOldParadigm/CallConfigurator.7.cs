@@ -3,7 +3,6 @@ using Guid = System.Guid;
 using Thread = System.Threading.Thread;
 using ParameterizedThreadStart = System.Threading.ParameterizedThreadStart;
 using ASITBox = ZALDETIA.CommonLibrary.ASITBox;
-using ConfiguratorStruct = ZALDETIA.CommonLibrary.ConfiguratorStruct;
 using ConfiguratorTypes = ZALDETIA.CommonLibrary.ConfiguratorTypes;
 using DateTime = System.DateTime;
 using Exception = System.Exception;

@@ -8,8 +8,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
 using ZALDETIA.CommonLibrary.ABTesting;
-using ZALDETIA.CommonLibrary.EnumMembers;
-using ZALDETIA.CommonLibrary.Linq;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
@@ -17,10 +15,7 @@ using ZALDETIA.LocalDataAccess;
 using WeltaRia;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.WebCommon;
-using WeltaRia.WrapConfigurator;
 using ZALDETIA.User;
-using ZALDETIA.WebServicesCommon;
-using ZALDETIA.Xml.Linq;
 using ApplicationQuery.Broker;
 using ApplicationQuery.Broker.IPC;
 using ZALDETIA.CommonLibrary.NameValue;
@@ -542,7 +537,7 @@ namespace ZALDETIA.CallOldParadigm
                         if (m_oAppDomainQueryBroker == null)
                             m_oAppDomainQueryBroker =
                                 new QueryBrokerServer(
-                                    new CachingCenterpointQueryBroker(m_oAppObj, m_oQuote, m_oProgrammingPoints),
+                                    new CachingBraberenQueryBroker(m_oAppObj, m_oQuote, m_oProgrammingPoints),
                                     m_oQuote.QuotationID);
 
                         abTestClient.SetBroker(m_oQuote.QuotationID);
@@ -561,7 +556,7 @@ namespace ZALDETIA.CallOldParadigm
                     if (this.m_oAppObj != null)
                     {
                         abTestClient.SetABTestDefinitions(this.m_oAppObj.GetABTestDefinitions());
-                        abTestClient.SetBroker(new CachingCenterpointQueryBroker(m_oAppObj, m_oQuote, m_oProgrammingPoints));
+                        abTestClient.SetBroker(new CachingBraberenQueryBroker(m_oAppObj, m_oQuote, m_oProgrammingPoints));
                     }
                 }
             }
@@ -582,8 +577,8 @@ namespace ZALDETIA.CallOldParadigm
         /// Takes the first active vendor whose ID matches. Both outputs stay null when none
         /// matches.
         /// </summary>
-        private static void GetPKVendorClientDBDataAccess(IDataAccess mainDataAccess, int PKVendorID,
-            out PKVendor PKVendorInfo, out IDataAccess PKVendorDataAccess)
+        private static void GetPKVendorClientDBDataAccess(ZALDETIA.IDataAccess.IDataAccess mainDataAccess, int PKVendorID,
+            out PKVendor PKVendorInfo, out ZALDETIA.IDataAccess.IDataAccess PKVendorDataAccess)
         {
             PKVendorInfo = null;
             PKVendorDataAccess = null;

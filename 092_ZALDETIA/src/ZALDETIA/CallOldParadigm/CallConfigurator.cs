@@ -7,7 +7,6 @@ using System.Windows.Forms;
 using System.Xml.Linq;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
-using ApplicationQuery.Broker.IPC;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
@@ -17,6 +16,7 @@ using WeltaRia;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.WebCommon;
 using ZALDETIA.User;
+using ApplicationQuery.Broker.IPC;
 
 namespace ZALDETIA.CallOldParadigm
 {
