@@ -1,8 +1,6 @@
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.Debugging;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Reporting;
 using System.Security.Principal;
 using System.Diagnostics.CodeAnalysis;
 
@@ -31,7 +29,9 @@ namespace WeltaRia
 		GetVendorSecurity,
 		CopyLineAcrossQuotes,
 		TemplateChanges,
-		SaveQuote
+		SaveQuote,
+		LEADTIMEGRAB = LeadTimeQuote,
+		EDITLINECOPYACROSSQUOTE = CopyLineAcrossQuotes
 	}
 	/// <summary>
 	/// Hooks for bringing a process to the front and for requesting a pricing-preference refresh.

@@ -1,8 +1,5 @@
-using ZALDETIA.ComponentCreator;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.DataModel;
-using ZALDETIA.DataModel.Processor;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -176,7 +173,7 @@ namespace WeltaRia
 
                 bool bRetVal = true;
                 string sTempOut = string.Empty;
-                if (m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), ref sTempOut))
+                if (m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), out sTempOut))
                 {
                     // The output is cleared before the wait. A non-null value afterwards can only
                     // come from ProcessOutputData, which the QuoteClosed event triggers.
@@ -239,7 +236,7 @@ namespace WeltaRia
 
                 bool bRetVal = true;
                 string sTempOut = string.Empty;
-                if (m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), ref sTempOut))
+                if (m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), out sTempOut))
                 {
                     m_oOutputData = null;
                     ZALDETIAVendorTBox.Show(new System.Threading.Thread(WaitingThread),
@@ -282,7 +279,7 @@ namespace WeltaRia
 
                 bool bRetVal = true;
                 string sTempOut = string.Empty;
-                if (m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), ref sTempOut))
+                if (m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), out sTempOut))
                 {
                     m_oOutputData = null;
                     ZALDETIAVendorTBox.Show(new System.Threading.Thread(WaitingThread),
@@ -333,7 +330,7 @@ namespace WeltaRia
 
                 bool bRetVal = true;
                 string sTempOut = string.Empty;
-                if (m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), ref sTempOut))
+                if (m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), out sTempOut))
                 {
                     m_oOutputData = null;
                     ZALDETIAVendorTBox.Show(new System.Threading.Thread(WaitingThread),
@@ -374,7 +371,7 @@ namespace WeltaRia
 
                 bool bRetVal = true;
                 string sTempOut = string.Empty;
-                if (m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), ref sTempOut))
+                if (m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), out sTempOut))
                 {
                     m_oOutputData = null;
                     ZALDETIAVendorTBox.Show(new System.Threading.Thread(WaitingThread),
@@ -416,7 +413,7 @@ namespace WeltaRia
 
                 bool bRetVal = true;
                 string sTempOut = string.Empty;
-                if (m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), ref sTempOut))
+                if (m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), out sTempOut))
                 {
                     m_oOutputData = null;
                     ZALDETIAVendorTBox.Show(new System.Threading.Thread(WaitingThread),
@@ -467,7 +464,7 @@ namespace WeltaRia
 
                 bool bRetVal = true;
                 string sTempOut = string.Empty;
-                if (m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), ref sTempOut))
+                if (m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), out sTempOut))
                 {
                     m_oOutputData = null;
                     ZALDETIAVendorTBox.Show(new System.Threading.Thread(WaitingThread),
@@ -518,7 +515,7 @@ namespace WeltaRia
 
                 bool bRetVal = true;
                 string sTempOut = string.Empty;
-                if (m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), ref sTempOut))
+                if (m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), out sTempOut))
                 {
                     m_oOutputData = null;
                     ZALDETIAVendorTBox.Show(new System.Threading.Thread(WaitingThread),
@@ -574,7 +571,7 @@ namespace WeltaRia
                 m_bWaitingForQuote = true;
                 bool bRetVal = false;
                 string sTempOut = string.Empty;
-                bRetVal = m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), ref sTempOut);
+                bRetVal = m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), out sTempOut);
                 if (bRetVal)
                 {
                     m_oOutputData = null;
@@ -616,7 +613,7 @@ namespace WeltaRia
                 m_bWaitingForQuote = true;
                 bool bRetVal = false;
                 string sTempOut = string.Empty;
-                bRetVal = m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), ref sTempOut);
+                bRetVal = m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), out sTempOut);
                 if (bRetVal)
                 {
                     m_oOutputData = null;
@@ -779,7 +776,7 @@ namespace WeltaRia
                 m_bWaitingForQuote = true;
                 bool bRetVal = false;
                 string sTempOut = string.Empty;
-                bRetVal = m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), ref sTempOut);
+                bRetVal = m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), out sTempOut);
                 if (bRetVal)
                 {
                     m_oOutputData = null;
@@ -935,7 +932,7 @@ namespace WeltaRia
             
                 string sTempOut = string.Empty;
                 bRetVal = m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(),
-                                                ref sTempOut);
+                                                out sTempOut);
                 if (bRetVal)
                 {
                     output.VendorSecurityXML = sTempOut;
@@ -960,7 +957,7 @@ namespace WeltaRia
                 m_bWaitingForQuote = true;
                 bool bRetVal = false;
                 string sTempOut = string.Empty;
-                bRetVal = m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), ref sTempOut);
+                bRetVal = m_oDataAccess.RunFunction(input.QuoteInputData.GetSerialization(), out sTempOut);
                 if (bRetVal)
                 {
                     m_oOutputData = null;
@@ -1006,7 +1003,7 @@ namespace WeltaRia
             try
             {
                 string sTempOut = string.Empty;
-                t_bReturnCode = m_oDataAccess.RunFunction(t_QuoteInputData.GetSerialization(), ref sTempOut);
+                t_bReturnCode = m_oDataAccess.RunFunction(t_QuoteInputData.GetSerialization(), out sTempOut);
 
                 if (t_bReturnCode)
                 {
@@ -1046,7 +1043,7 @@ namespace WeltaRia
                 oMyInput.DealerCopyLastUpdated = gc_dtLastUpdated;
 
        		   string sTempOut = string.Empty;
-                g_bUpdateQuoteReturnCode = m_oDataAccess.RunFunction(oMyInput.GetSerialization(), ref sTempOut);
+                g_bUpdateQuoteReturnCode = m_oDataAccess.RunFunction(oMyInput.GetSerialization(), out sTempOut);
  
                if (g_bUpdateQuoteReturnCode)
                 {

@@ -320,7 +320,7 @@ namespace WeltaRia
 
             if (this.KeepCustomPricingOnlyForLIM)
             {
-                xmlWriter.WriteElementString("KeepCustomPriceOnlyForLIM", this.KeepCustomPricingOnlyForLIM.ToString());
+                xmlWriter.WriteElementString("KeepCustomPricingOnlyForLIM", this.KeepCustomPricingOnlyForLIM.ToString());
             }
             xmlWriter.WriteEndElement();
 

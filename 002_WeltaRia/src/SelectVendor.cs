@@ -6,7 +6,6 @@ namespace WeltaRia
     using System.Windows.Forms;
     using ZALDETIA.CommonLibrary;
     using ZALDETIA.CommonLibrary.DealerVendor;
-    using ZALDETIA.CommonUI.Window;
 
     /// <summary>Form for selecting which vendor to load.</summary>
     public class SelectVendor : Form

@@ -12,7 +12,7 @@ namespace WeltaRia
         /// be center stacked or use the dual-mull single-window stacking. The first set must allow
         /// growing and must have a width call on every window.
         /// </summary>
-        public static bool CanSyncByCallWidth(AWindowGroup oWG, string CustomDimensionNameWidth, bool ForSeriesChange)
+        public static bool CanSyncByCallWidth(AWindowGroup oWG, string CustomDimensionNameWidth, bool ForSeriesChange = false)
         {
             if (oWG.HasCustomMullUnits())
             {

@@ -11,6 +11,7 @@ namespace ZALDETIA.CommonLibrary
         void AbortWorkWithOptionalMessage(string Message);
         void InitializeByDelegateOnly();
         void TerminateByDelegateOnly();
+        void TerminateWithoutDelegate();
         void CancelButtonEnable(bool Value);
         void SetMin(int min);
         void SetMax(int max);

@@ -131,7 +131,13 @@ namespace WeltaRia.WebCommon
         ERR_MISSING_LINEITEM_MASTER_INFO = MissingLineItemMasterInfo,
         UserCanceled = Canceled,
         DataMissing = DataNotFoundInDatabase,
-        ErrorInServerOperation = ServerError
+        ErrorInServerOperation = ServerError,
+		TransactionSucceeded = Success,
+		rcGood = Success,
+		ok = Success,
+		BadSessionTicket = 53,
+		Warning = 54,
+		NoPOGenerated = 55
 	}
 
     /// <summary>
@@ -296,7 +302,22 @@ namespace WeltaRia.WebCommon
         TemplateOption,
         Projects,
         ROVendorQuotes,
-        ChangeOrders
+        ChangeOrders,
+        Project = Projects,
+        // Members the business logic names (appended).
+        COPPED = 7,
+        Exports = 8,
+        GeneralForDrawingRequest = 9,
+        GeneralForOrder = 10,
+        GeneralForQuoteTemplate = 11,
+        None = 12,
+        ProjectQuote = 13,
+        ProjectScheduler = 14,
+        QuoteCopy = 15,
+        QuoteTemplate = 16,
+        ServiceOrdering = 17,
+        SpecifyReturns = 18,
+        SpecifyTemplates = 19
     }
 
     public enum TwoStepCompanyMarkupTypes
@@ -328,7 +349,9 @@ namespace WeltaRia.WebCommon
         NOT_DEFINED = 6,
         NoMarkUp = 7,
         None = NOT_DEFINED,
-        NoMarkup = NoMarkUp, NotSet = NOT_DEFINED
+        NoMarkup = NoMarkUp, NotSet = NOT_DEFINED,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        ClientDefault = 8, Installation, SupplyOnly, TwoStepCompanyDefault, TwoStepCompanyMarginSpecific, TwoStepCompanyMarkupSpecific
     }
 
     public enum TwoStepCompanyMarkupPriceTypes
@@ -344,6 +367,8 @@ namespace WeltaRia.WebCommon
         NA = NotSet,
         SellPrice,
         NOT_DEFINED = NotSet,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        Fixed = 7
     }
 
     public interface IOwnedDataSerializable
@@ -387,7 +412,10 @@ namespace WeltaRia.WebCommon
         CustomOriginallySHA512,
         MD5_Cannonical_BOM_XML,
         Default = UnitConfiguration,
-        QuoteHashCode = UnitConfiguration
+        QuoteHashCode = UnitConfiguration,
+        // Members the business logic names (appended).
+        MD5 = 8,
+        Old = 9
     }
 
     public enum QuoteHashCodeTypeVersion

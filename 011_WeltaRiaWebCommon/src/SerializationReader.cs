@@ -63,6 +63,8 @@ namespace WeltaRia.WebCommon
 
         public string[] ReadStringArray() { List<string> list = ReadList<string>(); return list == null ? null : list.ToArray(); }
 
+        public int[] ReadInt32Array() { List<int> list = ReadList<int>(); return list == null ? null : list.ToArray(); }
+
         public Guid[] ReadGuidArray() { List<Guid> list = ReadList<Guid>(); return list == null ? null : list.ToArray(); }
 
         public Dictionary<TKey, TValue> ReadDictionary<TKey, TValue>()

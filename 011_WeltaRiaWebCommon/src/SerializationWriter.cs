@@ -51,6 +51,8 @@ namespace WeltaRia.WebCommon
 
         public void Write(object[] values) { WriteItems(values, values == null ? 0 : values.Length); }
 
+        public void Write(int[] values) { WriteItems(values, values == null ? 0 : values.Length); }
+
         public void Write<TKey, TValue>(Dictionary<TKey, TValue> values)
         {
             WriteItems(values == null ? null : values.Keys, values == null ? 0 : values.Count);

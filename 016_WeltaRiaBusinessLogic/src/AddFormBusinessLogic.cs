@@ -181,7 +181,7 @@ namespace WeltaRia.BusinessLogic
         /// Product units then get a windowset standard or a standard2 applied; other units get a
         /// layout and window fill.
         /// </summary>
-        public void RunLogicForWindowSetAdd(out bool NewWGCreated, ref AWindowGroup windowGroup, AWindowset windowSet, EUnitType unitType, Standard selectedStandard, Guid standardID, AWindowGroup originalEditGroup)
+        public void RunLogicForWindowSetAdd(out bool NewWGCreated, ref AWindowGroup windowGroup, AWindowset windowSet, EUnitType unitType, Standard selectedStandard, Guid standardID = default(Guid), AWindowGroup originalEditGroup = null)
         {
             NewWGCreated = false;
 

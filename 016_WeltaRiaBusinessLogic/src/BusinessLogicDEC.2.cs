@@ -1322,7 +1322,7 @@ namespace WeltaRia.BusinessLogic
             foreach (CustomerPriceItem priceItem in quote.CustomerPriceItems)
             {
                 // Type is a flags value. Only tier promotions for the current brand are kept.
-                if ((priceItem.Type & CustomerPriceItemType.CustomerPromotionTier) == CustomerPriceItemType.CustomerPromotionTier &&
+                if ((priceItem.Type & CustomerPriceItem.Types.CustomerPromotionTier) == CustomerPriceItem.Types.CustomerPromotionTier &&
                     pricingWindowGroup.DataAccess.CurrentBrandID == priceItem.BrandID)
                 {
                     output.TieredPromotions.Add(priceItem);
@@ -1507,7 +1507,7 @@ namespace WeltaRia.BusinessLogic
 
                 for (int modIndex = 0; modIndex < li.PricingModifiersCustomerBase.Count; modIndex++)
                 {
-                    NameValue.clsNameValueVisible basePriceMod = li.PricingModifiersCustomerBase[modIndex];
+                    CommonLibrary.NameValue.clsNameValueVisible basePriceMod = li.PricingModifiersCustomerBase[modIndex];
                     priceModsPerLine.CustomerPriceMods.Add(basePriceMod);
 
                     double modPrice;
@@ -1527,7 +1527,7 @@ namespace WeltaRia.BusinessLogic
                         // when the names match and the prices differ by more than half a cent.
                         if (ShowPromotionSavings && li.AppliedCustomerPromotions.Count != 0 && modIndex < li.PricingModifiersCustomer.Count)
                         {
-                            NameValue.clsNameValueVisible customerPriceMod = li.PricingModifiersCustomer[modIndex];
+                            CommonLibrary.NameValue.clsNameValueVisible customerPriceMod = li.PricingModifiersCustomer[modIndex];
                             if (basePriceMod.Name == customerPriceMod.Name && !customerPriceMod.ValueD.Equals(basePriceMod.ValueD))
                             {
                                 double customerModPrice;
@@ -1578,9 +1578,9 @@ namespace WeltaRia.BusinessLogic
         /// modifiers than customer modifiers stops the pairing and returns what has been paired so
         /// far. A repeated key throws.
         /// </summary>
-        private static Dictionary<NameValue.clsNameValueVisible, NameValue.clsNameValueVisible> GetPricingModFromLIM(clsLineItemMaster LIM)
+        private static Dictionary<CommonLibrary.NameValue.clsNameValueVisible, CommonLibrary.NameValue.clsNameValueVisible> GetPricingModFromLIM(clsLineItemMaster LIM)
         {
-            Dictionary<NameValue.clsNameValueVisible, NameValue.clsNameValueVisible> priceMods = new Dictionary<NameValue.clsNameValueVisible, NameValue.clsNameValueVisible>();
+            Dictionary<CommonLibrary.NameValue.clsNameValueVisible, CommonLibrary.NameValue.clsNameValueVisible> priceMods = new Dictionary<CommonLibrary.NameValue.clsNameValueVisible, CommonLibrary.NameValue.clsNameValueVisible>();
             foreach (clsLineItem lineItem in LIM.LineItems)
             {
                 if (lineItem.PricingModifiersCustomerBase.Count > lineItem.PricingModifiersCustomer.Count)
@@ -1596,12 +1596,12 @@ namespace WeltaRia.BusinessLogic
             return priceMods;
         }
 
-        private static NameValue.clsNameValueVisibleList GetPricingModsForCustomerPriceFromLIM(clsLineItemMaster LIM)
+        private static CommonLibrary.NameValue.clsNameValueVisibleList GetPricingModsForCustomerPriceFromLIM(clsLineItemMaster LIM)
         {
-            NameValue.clsNameValueVisibleList priceMods = new NameValue.clsNameValueVisibleList();
+            CommonLibrary.NameValue.clsNameValueVisibleList priceMods = new CommonLibrary.NameValue.clsNameValueVisibleList();
             foreach (clsLineItem lineItem in LIM.LineItems)
             {
-                foreach (NameValue.clsNameValueVisible priceMod in lineItem.PricingModifiersCustomerBase)
+                foreach (CommonLibrary.NameValue.clsNameValueVisible priceMod in lineItem.PricingModifiersCustomerBase)
                 {
                     priceMods.Add(priceMod);
                 }

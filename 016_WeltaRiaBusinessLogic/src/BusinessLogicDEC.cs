@@ -555,7 +555,7 @@ namespace WeltaRia.BusinessLogic
                                 windowGroup.ParadigmPlusAppConfig.CustomDimensionNameHeight);
 
                 SyncWindowSetObjects.SyncWindowSetData(windowGroup, currentWindowset, ref newWindowset, false, windowGroup.ParadigmPlusAppConfig.CustomDimensionNameWidth,
-                        windowGroup.ParadigmPlusAppConfig.CustomDimensionNameHeight, allowSyncingHorizontalAndVertical, allowSwapHeightWidth);
+                        windowGroup.ParadigmPlusAppConfig.CustomDimensionNameHeight, allowSyncingHorizontalAndVertical, allowSwapHeightWidth, SynchronizationContext.ChangeWindowset);
 
             }
 
@@ -1017,7 +1017,7 @@ namespace WeltaRia.BusinessLogic
             stringBuilder.AppendLine(tab + Strings.PricingModifiers);
 
             int counter = 0;
-            foreach (NameValue.clsNameValueVisible pricingModifier in common.PricingModifiers)
+            foreach (CommonLibrary.NameValue.clsNameValueVisible pricingModifier in common.PricingModifiers)
             {
                 if (showAllMods || pricingModifier.Visible)
                 {
@@ -1033,7 +1033,7 @@ namespace WeltaRia.BusinessLogic
 
             stringBuilder.AppendLine(tab + Strings.Discounts);
             counter = 0;
-            foreach (NameValue.clsNameValueVisible discount in common.Discounts)
+            foreach (CommonLibrary.NameValue.clsNameValueVisible discount in common.Discounts)
             {
                 if (showAllMods || discount.Visible)
                 {
@@ -1671,7 +1671,7 @@ namespace WeltaRia.BusinessLogic
             NomenclatureRoles nomenclatureRole,
             GlobalChangeList globalChangesToApply,
             GlobalChangeList preferences,
-            bool applyingFavorite)
+            bool applyingFavorite = false)
         {
             nomenclatureMessages = null;
 
@@ -1700,7 +1700,7 @@ namespace WeltaRia.BusinessLogic
                     null,
                     true,
                     false,
-                    out windowGroupBreakoutOverridesClone);
+                    ref windowGroupBreakoutOverridesClone);
             }
 
             if (globalChangesToApply != null && globalChangesToApply.Count > 0 && !applyingFavorite)
@@ -1722,7 +1722,7 @@ namespace WeltaRia.BusinessLogic
                     null,
                     true,
                     false,
-                    out windowGroupBreakoutOverridesClone);
+                    ref windowGroupBreakoutOverridesClone);
             }
 
             if (!applyingFavorite)
@@ -1923,7 +1923,7 @@ namespace WeltaRia.BusinessLogic
                                 windowset = GetWindowSetForDimension(dimension, windowGroup);
                             }
                         }
-                        else if (limitationType == LimitationTypes.WindowSet)
+                        else if (limitationType == LimitationTypes.Windowset)
                         {
                             windowset = GetWindowSetForDimension(dimension, windowGroup);
                         }
@@ -2023,12 +2023,12 @@ namespace WeltaRia.BusinessLogic
         /// Finds the window that owns this grille app object by reference. The break leaves only
         /// the inner loop, so a later match in another windowset wins.
         /// </summary>
-        public static ZALDETIA.WindowClassLibrary.AWindow GetWindowForGrilleType(ZALDETIA.WindowClassLibrary.AGrilleApp grilleApp, ZALDETIA.WindowClassLibrary.AWindowGroup windowGroup)
+        public static WeltaRia.AWindow GetWindowForGrilleType(WeltaRia.AGrilleApp grilleApp, WeltaRia.AWindowGroup windowGroup)
         {
-            ZALDETIA.WindowClassLibrary.AWindow window = null;
-            foreach (ZALDETIA.WindowClassLibrary.AWindowset windowset in windowGroup.WindowSets)
+            WeltaRia.AWindow window = null;
+            foreach (WeltaRia.AWindowset windowset in windowGroup.WindowSets)
             {
-                foreach (ZALDETIA.WindowClassLibrary.AWindow possibleWindow in windowset.Windows)
+                foreach (WeltaRia.AWindow possibleWindow in windowset.Windows)
                 {
                     if (possibleWindow.Grilleapp == grilleApp)
                     {
@@ -2040,12 +2040,12 @@ namespace WeltaRia.BusinessLogic
             return window;
         }
 
-        public static ZALDETIA.WindowClassLibrary.AWindow GetWindowForGrillePattern(ZALDETIA.WindowClassLibrary.AGrillePattern grillePattern, ZALDETIA.WindowClassLibrary.AWindowGroup windowGroup)
+        public static WeltaRia.AWindow GetWindowForGrillePattern(WeltaRia.AGrillePattern grillePattern, WeltaRia.AWindowGroup windowGroup)
         {
-            ZALDETIA.WindowClassLibrary.AWindow window = null;
-            foreach (ZALDETIA.WindowClassLibrary.AWindowset windowset in windowGroup.WindowSets)
+            WeltaRia.AWindow window = null;
+            foreach (WeltaRia.AWindowset windowset in windowGroup.WindowSets)
             {
-                foreach (ZALDETIA.WindowClassLibrary.AWindow possibleWindow in windowset.Windows)
+                foreach (WeltaRia.AWindow possibleWindow in windowset.Windows)
                 {
                     if (possibleWindow.Grillepattern == grillePattern)
                     {
@@ -2057,12 +2057,12 @@ namespace WeltaRia.BusinessLogic
             return window;
         }
 
-        public static ZALDETIA.WindowClassLibrary.AWindow GetWindowForGlass(Glass gl, ZALDETIA.WindowClassLibrary.AWindowGroup windowGroup)
+        public static WeltaRia.AWindow GetWindowForGlass(Glass gl, WeltaRia.AWindowGroup windowGroup)
         {
-            ZALDETIA.WindowClassLibrary.AWindow window = null;
-            foreach (ZALDETIA.WindowClassLibrary.AWindowset windowset in windowGroup.WindowSets)
+            WeltaRia.AWindow window = null;
+            foreach (WeltaRia.AWindowset windowset in windowGroup.WindowSets)
             {
-                foreach (ZALDETIA.WindowClassLibrary.AWindow possibleWindow in windowset.Windows)
+                foreach (WeltaRia.AWindow possibleWindow in windowset.Windows)
                 {
                     if (possibleWindow.glass.Contains(gl))
                     {
@@ -2078,9 +2078,9 @@ namespace WeltaRia.BusinessLogic
         /// This also searches sub-units, unlike the grille lookups, which check top-level windows
         /// only.
         /// </summary>
-        public static ZALDETIA.WindowClassLibrary.AWindow GetWindowForDimension(Dimension d, ZALDETIA.WindowClassLibrary.AWindowGroup windowGroup)
+        public static WeltaRia.AWindow GetWindowForDimension(Dimension d, WeltaRia.AWindowGroup windowGroup)
         {
-            foreach (ZALDETIA.WindowClassLibrary.AWindow w in windowGroup.GetAllWindowsAndSubunits())
+            foreach (WeltaRia.AWindow w in windowGroup.GetAllWindowsAndSubunits())
             {
                 if (w.Dimensions.Contains(d))
                 {
@@ -2090,7 +2090,7 @@ namespace WeltaRia.BusinessLogic
             return null;
         }
 
-        public static ZALDETIA.WindowClassLibrary.AWindow GetWindowForQuestion(ZALDETIA.WindowClassLibrary.Question q, ZALDETIA.WindowClassLibrary.AWindowGroup windowGroup)
+        public static WeltaRia.AWindow GetWindowForQuestion(WeltaRia.Question q, WeltaRia.AWindowGroup windowGroup)
 		{
 			return GetWindowForQuestion(q, windowGroup, out _);
 		}
@@ -2099,10 +2099,10 @@ namespace WeltaRia.BusinessLogic
 		/// Also returns the question group that contains the question, which is used to match
 		/// groups by BackendName.
 		/// </summary>
-		internal static ZALDETIA.WindowClassLibrary.AWindow GetWindowForQuestion(ZALDETIA.WindowClassLibrary.Question q, ZALDETIA.WindowClassLibrary.AWindowGroup windowGroup, out QuestionGroup foundGroup)
+		internal static WeltaRia.AWindow GetWindowForQuestion(WeltaRia.Question q, WeltaRia.AWindowGroup windowGroup, out QuestionGroup foundGroup)
 		{
 			foundGroup = null;
-			foreach (ZALDETIA.WindowClassLibrary.AWindow w in windowGroup.GetAllWindowsAndSubunits())
+			foreach (WeltaRia.AWindow w in windowGroup.GetAllWindowsAndSubunits())
 			{
 				foreach (QuestionGroup oQG in w.QuestionGroups)
 				{
@@ -2116,11 +2116,11 @@ namespace WeltaRia.BusinessLogic
 			return null;
 		}
 
-        public static ZALDETIA.WindowClassLibrary.AWindowset GetWindowSetForDimension(ZALDETIA.WindowClassLibrary.Dimension d, ZALDETIA.WindowClassLibrary.AWindowGroup windowGroup)
+        public static WeltaRia.AWindowset GetWindowSetForDimension(WeltaRia.Dimension d, WeltaRia.AWindowGroup windowGroup)
         {
-            ZALDETIA.WindowClassLibrary.AWindowset windowset = null;
+            WeltaRia.AWindowset windowset = null;
 
-            foreach (ZALDETIA.WindowClassLibrary.AWindowset ws in windowGroup.WindowSets)
+            foreach (WeltaRia.AWindowset ws in windowGroup.WindowSets)
             {
                 if (ws.Dimensions.Contains(d))
                 {
@@ -2132,12 +2132,12 @@ namespace WeltaRia.BusinessLogic
             return windowset;
         }
 
-        public static ZALDETIA.WindowClassLibrary.AWindow GetWindowForGrilleTypeQuestion(ZALDETIA.WindowClassLibrary.Question q, ZALDETIA.WindowClassLibrary.AWindowGroup windowGroup)
+        public static WeltaRia.AWindow GetWindowForGrilleTypeQuestion(WeltaRia.Question q, WeltaRia.AWindowGroup windowGroup)
         {
-            ZALDETIA.WindowClassLibrary.AWindow window = null;
-            foreach (ZALDETIA.WindowClassLibrary.AWindowset windowset in windowGroup.WindowSets)
+            WeltaRia.AWindow window = null;
+            foreach (WeltaRia.AWindowset windowset in windowGroup.WindowSets)
             {
-                foreach (ZALDETIA.WindowClassLibrary.AWindow possibleWindow in windowset.Windows)
+                foreach (WeltaRia.AWindow possibleWindow in windowset.Windows)
                 {
                     if (possibleWindow.Grilleapp != null && possibleWindow.Grilleapp.Questions.Contains(q))
                     {
@@ -2157,7 +2157,7 @@ namespace WeltaRia.BusinessLogic
         public static List<QuestionInformation> FindLimitationSourceQuestions(
             Limitations limit,
             AWindowGroup windowGroup,
-            List<WeltaRia.Reporting.QuestionSectionInformation> sections)
+            List<BusinessLogic.QuestionSectionInformation> sections)
         {
             var sourceQuestions = new List<QuestionInformation>();
 
@@ -2333,8 +2333,8 @@ namespace WeltaRia.BusinessLogic
             {
                 switch (question.QuestionClass)
                 {
-                    case WeltaRia.Reporting.QuestionClass.MullValueQuestion:
-                    case WeltaRia.Reporting.QuestionClass.MullCustomValueQuestion:
+                    case BusinessLogic.QuestionClass.MullValueQuestion:
+                    case BusinessLogic.QuestionClass.MullCustomValueQuestion:
                         if (firstQuestionSourceLimitation == null)
                         {
                             firstQuestionSourceLimitation = question;
@@ -2554,7 +2554,7 @@ namespace WeltaRia.BusinessLogic
 		/// Writes question count metrics only when a performance recorder exists. The preference
 		/// match count is written only when preferences were part of the assessment.
 		/// </summary>
-		public static void CalculateInitalQuestionMetrics(int brandID, int? productSelectionCount, List<ParadigmPlus.Reporting.QuestionSectionInformation> questionSections, bool includePreferences)
+		public static void CalculateInitalQuestionMetrics(int brandID, int? productSelectionCount, List<BusinessLogic.QuestionSectionInformation> questionSections, bool includePreferences)
 		{
 			if (ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject != null)
 			{
@@ -2599,7 +2599,7 @@ namespace WeltaRia.BusinessLogic
 			}
 		}
 
-		private static QuestionMetrics CountQuestions(List<ParadigmPlus.Reporting.QuestionSectionInformation> questionSections)
+		private static QuestionMetrics CountQuestions(List<BusinessLogic.QuestionSectionInformation> questionSections)
 		{
 			var newMetrics = new QuestionMetrics();
 			foreach (var section in questionSections)
@@ -2614,7 +2614,7 @@ namespace WeltaRia.BusinessLogic
 		/// If a question is locked no metrics are gathered.
 		/// </summary>
 		/// <param name="SectionInfo">The gathered questions from a product assessment.</param>
-		private static QuestionMetrics CountQuestions(ParadigmPlus.Reporting.QuestionSectionInformation SectionInfo)
+		private static QuestionMetrics CountQuestions(BusinessLogic.QuestionSectionInformation SectionInfo)
 		{
 			QuestionMetrics sectionCount = new QuestionMetrics();
 
@@ -2636,7 +2636,7 @@ namespace WeltaRia.BusinessLogic
 		/// If a question is locked no metrics are gathered.
 		/// </summary>
 		/// <param name="questions"></param>
-		private static QuestionMetrics CountQuestions(List<ParadigmPlus.Reporting.QuestionInformation> questions)
+		private static QuestionMetrics CountQuestions(List<BusinessLogic.QuestionInformation> questions)
 		{
 			QuestionMetrics QCount = new QuestionMetrics();
 			foreach (var currentQuestion in questions)

@@ -6,6 +6,7 @@ using System.Globalization;
 using ZALDETIA.CommonLibrary.Preferences;
 using System.Linq;
 using ZALDETIA.CommonLibrary;
+using ZALDETIA.ApplicationObject;
 using WeltaRia.Data;
 
 namespace WeltaRia.BusinessLogic

@@ -57,7 +57,7 @@ namespace WeltaRia.BusinessLogic
             {
                 AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(start, stop,
                                                                          TimedInfoOperation.UpdateLayoutQuestionStructure,
-                                                                         SetFromDataOrUi: true, ConfiguratorTypes.SwitchLaunch,
+                                                                         true, ConfiguratorTypes.SwitchLaunch,
                                                                          string.Empty, m_oConfigApp.ConfiguratorSessionID,
                                                                          m_bForCombinedProductSelectionAndDEC, windowSet.DataAccess.CurrentBrandID);
             }
@@ -91,7 +91,7 @@ namespace WeltaRia.BusinessLogic
             {
                 AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(start, stop,
                                                                          TimedInfoOperation.UpdateLayoutQuestionStructure,
-                                                                         SetFromDataOrUi: true, ConfiguratorTypes.SwitchLaunch,
+                                                                         true, ConfiguratorTypes.SwitchLaunch,
                                                                          string.Empty, m_oConfigApp.ConfiguratorSessionID,
                                                                          m_bForCombinedProductSelectionAndDEC, windowSet.DataAccess.CurrentBrandID);
             }

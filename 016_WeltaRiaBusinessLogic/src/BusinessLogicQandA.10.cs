@@ -21,7 +21,7 @@ namespace WeltaRia.BusinessLogic
         /// against both the preference's answer name and its value.
         /// </summary>
         static QuestionInformation AddGrillePatternQuestion(GenerateDecModeQandAParams generateDECParams, AWindow nextWindow,
-            string currentGrillePattern, string grillePatternQuestionName, GrilleQuestion grilleQuestion, bool forDiffers)
+            string currentGrillePattern, string grillePatternQuestionName, GrilleQuestion grilleQuestion, bool forDiffers = false)
         {
             var ret = new QuestionInformation();
             ret.BrandID = generateDECParams.WindowGroup.DataAccess.CurrentBrandID;
@@ -80,7 +80,7 @@ namespace WeltaRia.BusinessLogic
         /// window has already been dereferenced above.
         /// </summary>
         static QuestionInformation AddGrilleAppQuestion(GenerateDecModeQandAParams generateDECParams, AWindow window,
-            string currentGrilleApp, string grilleAppQuestionName, GrilleQuestion grilleQuestion, bool forDiffers)
+            string currentGrilleApp, string grilleAppQuestionName, GrilleQuestion grilleQuestion, bool forDiffers = false)
         {
             var ret = new QuestionInformation();
             ret.BrandID = generateDECParams.WindowGroup.DataAccess.CurrentBrandID;

@@ -198,7 +198,7 @@ namespace WeltaRia.BusinessLogic
                     {
                         // An ID is first looked up as a window and only then as a mull. IDs that
                         // match neither are silently ignored.
-                        AWindow oWindow = WindowGroup.FindWindowByID(oImageID, ref oWindowset);
+                        AWindow oWindow = WindowGroup.FindWindowByID(oImageID, out oWindowset);
                         if (oWindow != null)
                         {
                             if (!SelectedWindowIDs.Contains(oImageID))
@@ -209,7 +209,7 @@ namespace WeltaRia.BusinessLogic
                         }
                         else
                         {
-                            Mull oMull = WindowGroup.FindMullByID(oImageID, ref oWindowset);
+                            Mull oMull = WindowGroup.FindMullByID(oImageID, out oWindowset);
                             if (oMull != null)
                             {
                                 if (oMull.MullOrientation == MullOrientations.Horizontal)
@@ -295,7 +295,7 @@ namespace WeltaRia.BusinessLogic
                 case ProductTreeImageType.Category:
                     bMatches = AnswerInfo.IntID == QuestionInfo.AnswerIntID;
                     break;
-                case ProductTreeImageType.Windowset:
+                case ProductTreeImageType.WindowSet:
                     bMatches = (AnswerInfo.IntID == QuestionInfo.AnswerIntID) &&
                         (AnswerInfo.BrandID == QuestionInfo.AnswerBrandID);
                     break;
@@ -395,9 +395,9 @@ namespace WeltaRia.BusinessLogic
             int SelectedWindowsetIndex,
             AWindowGroup WindowGroup,
             MultiBrandDataAccess DataAccessDictionary, 
-            bool disallowNomenclature,
-            int preferredProductCategoryID,
-            int guidedProductSelectionNodeID)
+            bool disallowNomenclature = false,
+            int preferredProductCategoryID = 0,
+            int guidedProductSelectionNodeID = 0)
         {
             QuestionSectionInformation oNewSection;
             List<QuestionInformation> oLayoutQuestions = null;
@@ -491,9 +491,9 @@ namespace WeltaRia.BusinessLogic
                 // Mappings are loaded only when retail categories are enabled and no
                 // RetailProductCategory setting is stored.
                 if (WindowGroup.ParadigmPlusAppConfig.UseRetailProductCategory &&
-                    string.IsNullOrEmpty(WindowGroup.DataAccess.LoadConfiguratorSettingsValue("RetailProductCategory")))
+                    string.IsNullOrEmpty(((IAppDataAccess)WindowGroup.DataAccess).LoadConfiguratorSettingsValue("RetailProductCategory")))
                 {
-                    oMappings = WindowGroup.DataAccess.GetRetailProductCategoryMappings();
+                    oMappings = ((IAppDataAccess)WindowGroup.DataAccess).GetRetailProductCategoryMappings();
                 }
 
                 // Build a product selection path for each selected window set.
@@ -539,11 +539,11 @@ namespace WeltaRia.BusinessLogic
                         {
                             // The guided search is tried first. If it finds nothing, the general
                             // search below runs without the guided node.
-                            oSolutionNode = FindTreeNodeInTreeNodeList(new ArrayList(ProductTreeToUse), oWS, null, guidedProductSelectionNodeID, guidedProductSelectionNodeID != 0, oWS.DataAccess);
+                            oSolutionNode = FindTreeNodeInTreeNodeList(new ArrayList(ProductTreeToUse), oWS, null, guidedProductSelectionNodeID, guidedProductSelectionNodeID != 0, (IAppDataAccess)oWS.DataAccess);
                         }
                         if (oSolutionNode == null)
                         {
-                            oSolutionNode = FindTreeNodeInTreeNodeList(new ArrayList(ProductTreeToUse), oWS, oProductCategoriesToSearch, 0, false, oWS.DataAccess);
+                            oSolutionNode = FindTreeNodeInTreeNodeList(new ArrayList(ProductTreeToUse), oWS, oProductCategoriesToSearch, 0, false, (IAppDataAccess)oWS.DataAccess);
                         }
                     }
                     // If any windowset cannot be located in the tree, the whole common path is
@@ -659,7 +659,7 @@ namespace WeltaRia.BusinessLogic
                         // Whether the windowset is knocked out depends on the workflow. For
                         // stacking it is whether any mulling sites exist for the change workflow;
                         // otherwise it is whether the windowset is not the first one (index > 0).
-                        if (WindowGroup.MullingWorkflow == ZALDETIA.Configurator.MullingWorkflows.StackingMulling)
+                        if (WindowGroup.MullingWorkflow == MullingWorkflows.StackingMulling)
                         {
                             bInKnockedOutState = BusinessLogicStacking.GetMullingSitesForChangeWorkflow(WindowGroup, SelectedWindowset).Count > 0;
                         }
@@ -968,7 +968,7 @@ namespace WeltaRia.BusinessLogic
         /// <param name="User">user to pull data from</param>
         /// <param name="NumericDisplayParameters">number display parameters for decimal places based on in/out of app</param>
         /// <param name="config">config to pull user based rounding from</param>
-        public static void GenerateTouchQuoteGridProductConfiguration(AssessmentTQProduct product, AvailableStepSetInformation steps, clsUser User, Data.NumericDisplayParameters NumericDisplayParameters, ParadigmPlusAppConfig config)
+        public static void GenerateTouchQuoteGridProductConfiguration(AssessmentTQProduct product, AvailableStepSetInformation steps, clsUser User, NumericDisplayParameters NumericDisplayParameters, ParadigmPlusAppConfig config)
         {
             AssessmentTQColumn productSelection = new AssessmentTQColumn();
             // The product-selection column is always added first, ahead of the step columns.

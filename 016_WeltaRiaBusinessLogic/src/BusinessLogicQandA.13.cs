@@ -76,7 +76,7 @@ namespace WeltaRia.BusinessLogic
                 assessmentTQColumn.Header = questionSectionInfo.SectionName;
                 if (questionSectionInfo.SectionType == QuestionSectionType.Dimensions)
                 {
-                    assessmentTQColumn.SpecialColumnType = AssessmentTQSpecialColumnType.DIMENSIONS;
+                    assessmentTQColumn.SpecialColumnType = AssessmentTQSpecialColumnType.Dimensions;
                 }
                 else
                 {
@@ -216,7 +216,7 @@ namespace WeltaRia.BusinessLogic
                 else //Single Window Mode
                 {
                     //649711: We need to tell the IQParser operational groups if KOD items identified in the DAM are present because DAM items that are KOD are not considered incorrect.
-                    WeltaRia.CommonQAManagement.Interrogator2Q.UpdateLegacyCommonStructures(generateDECParams.WindowGroup, DAMItemsKOD: false, ConvertExterior: true);
+                    WeltaRia.CommonQAManagement.Interrogator2Q.UpdateLegacyCommonStructures(generateDECParams.WindowGroup);
 
                     AWindow window = generateDECParams.SelectedWindows[0];
                     //Get common logic properties of the currently selected unit

@@ -610,7 +610,7 @@ namespace WeltaRia.BusinessLogic
                 {
                     if (generateDECParams.WindowGroup.WindowSets[0] != null && generateDECParams.WindowGroup.WindowSets[0].CustomMulling == false) //but if the break is explicit in the DB, don't find them
                     {
-                        if (windowDimension.MeasurementKind == MeasurementTypes.HEIGHT || windowDimension.MeasurementKind == MeasurementTypes.MULL) //lock the measureable dims for each wst
+                        if (windowDimension.MeasurementKind == MeasurementTypes.Height || windowDimension.MeasurementKind == MeasurementTypes.MULL) //lock the measureable dims for each wst
                         {
                             // IsLocked is used instead of setting the dimension's Locked flag, so
                             // that the greyed-out answers are kept.

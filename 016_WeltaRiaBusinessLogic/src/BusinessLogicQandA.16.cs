@@ -432,7 +432,7 @@ namespace WeltaRia.BusinessLogic {
 		public static void ApplyStandardSizeRecommendation(AWindowset SourceWindowset, IStandardSizeRecommendation StandardRecommendation) {
 
 			// The third argument is passed as true on every call from here.
-			WeltaRia.BusinessLogic.ApplySizeRecommendationToWindowsetParams uparams = new WeltaRia.BusinessLogic.ApplySizeRecommendationToWindowsetParams(SourceWindowset,
+			WeltaRia.ApplySizeRecommendationToWindowsetParams uparams = new WeltaRia.ApplySizeRecommendationToWindowsetParams(SourceWindowset,
 																																					StandardRecommendation,
 																																					true);
 

@@ -229,11 +229,11 @@ namespace WeltaRia.BusinessLogic
                                 }
 
                                 if (WDim != null)
-                                    result = applicator.ApplyDimensionToWindow(WDim, answer.CallWidth.ID, propChangedParams.Window, propChangedParams.Windowset, propChangedParams.MirrorHold, answeredBy);
+                                    result = applicator.ApplyDimensionToWindow(WDim, answer.WidthAnswer.ID, propChangedParams.Window, propChangedParams.Windowset, propChangedParams.MirrorHold, answeredBy);
                                 // The result is OR-ed, so the refresh runs when either half
                                 // changed anything.
                                 if (HDim != null)
-                                    result |= applicator.ApplyDimensionToWindow(HDim, answer.CallHeight.ID, propChangedParams.Window, propChangedParams.Windowset, propChangedParams.MirrorHold, answeredBy);
+                                    result |= applicator.ApplyDimensionToWindow(HDim, answer.HeightAnswer.ID, propChangedParams.Window, propChangedParams.Windowset, propChangedParams.MirrorHold, answeredBy);
                                 propChangedParams.TriggerChange = result;
                             }
                             else

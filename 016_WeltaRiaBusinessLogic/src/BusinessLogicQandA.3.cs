@@ -157,7 +157,7 @@ namespace WeltaRia.BusinessLogic
                 propChangedParams.WindowList,
                 propChangedParams.WindowGuidList,
                 propChangedParams.WindowsetIndex,
-                callSize.CallWidth.ID,
+                callSize.WidthAnswer.ID,
                 answeredBy: answeredBy);
             if (dimension2 != null)
               flag |= ApplyDimensionToWS(propChangedParams.WindowGroup,
@@ -165,7 +165,7 @@ namespace WeltaRia.BusinessLogic
                 propChangedParams.WindowList,
                 propChangedParams.WindowGuidList,
                 propChangedParams.WindowsetIndex,
-                callSize.CallHeight.ID,
+                callSize.HeightAnswer.ID,
                 answeredBy: answeredBy);
             propChangedParams.TriggerChange = flag;
           }
@@ -334,7 +334,7 @@ namespace WeltaRia.BusinessLogic
                   index,
                   str1,
                   NumericDisplayParameters: NumericDisplayParameters,
-                  answeredBy: answeredBy);
+                  answeredby: answeredBy);
             }
             else
               propChangedParams.TriggerChange = ApplyGrilleAppQuestionToWS(propChangedParams.WindowGroup,
@@ -344,7 +344,7 @@ namespace WeltaRia.BusinessLogic
                 propChangedParams.WindowsetIndex,
                 str1,
                 NumericDisplayParameters: NumericDisplayParameters,
-                answeredBy: answeredBy);
+                answeredby: answeredBy);
             // Parsing happens after the apply. This only decides autoAdvance, and a parse
             // exception forces a redraw.
             if (propChangedParams.Question.QuestionType == QuestionTypes.FreeNumeric)
@@ -383,7 +383,7 @@ namespace WeltaRia.BusinessLogic
                   propChangedParams.WindowGuidList,
                   index,
                   propChangedParams.Answer.ID,
-                  answeredBy: answeredBy);
+                  answeredby: answeredBy);
             }
             else
               propChangedParams.TriggerChange = ApplyGrilleAppQuestionToWS(propChangedParams.WindowGroup,
@@ -392,7 +392,7 @@ namespace WeltaRia.BusinessLogic
                 propChangedParams.WindowGuidList,
                 propChangedParams.WindowsetIndex,
                 propChangedParams.Answer.ID,
-                answeredBy: answeredBy);
+                answeredby: answeredBy);
           }
           // Grille truncation is reset for every grille app question type, even when the answer
           // was not applied.
@@ -551,7 +551,7 @@ namespace WeltaRia.BusinessLogic
             propChangedParams.WindowGroup,
             propChangedParams.TipToTipDimensions,
             NumericDisplayParameters,
-            answeredBy: answeredBy);
+            answeredby: answeredBy);
           break;
         case WindowGroupQuestionEnum.Dimension:
           propChangedParams.Operation = TimedInfoOperation.UserChangeWindowGroupDimensionValue;
@@ -631,7 +631,7 @@ namespace WeltaRia.BusinessLogic
                 propChangedParams.WindowGroup.DataAccess,
                 false,
                 false,
-                standardInfo:answer))
+                answer))
               break;
             propChangedParams.WindowGroup.CalcMullWindowGroups(false);
             // MajorChanged is raised only on success. A failed apply leaves the flags unchanged.
@@ -709,9 +709,9 @@ namespace WeltaRia.BusinessLogic
             if (propChangedParams.TriggerChange)
             {
               if (firstDimension != null)
-                windowset.TrackDimensionChange(firstDimension, callSize.CallWidth, answeredBy);
+                windowset.TrackDimensionChange(firstDimension, callSize.WidthAnswer, answeredBy);
               if (secondDimension != null)
-                windowset.TrackDimensionChange(secondDimension, callSize.CallHeight, answeredBy);
+                windowset.TrackDimensionChange(secondDimension, callSize.HeightAnswer, answeredBy);
             }
           }
           else if (propChangedParams.Dimension.QuestionType == QuestionTypes.Pick)

@@ -5,6 +5,8 @@ namespace WeltaRia.BusinessLogic
     using System.Collections.Generic;
     
     using ZALDETIA.CommonLibrary;
+    // Questions' types are WeltaRia's QuestionTypes; the CommonLibrary import above would take its own enum of that name.
+    using QuestionTypes = WeltaRia.QuestionTypes;
     using WeltaRia.Data;
 	using WeltaRia.CommonQAManagement;
     using System.Linq;
@@ -548,7 +550,7 @@ namespace WeltaRia.BusinessLogic
                             }
                         }
                         bool Proceed = true;
-                        windowgroup.TrackTipToTipDimensionChange(tipToTipCheckDimensions, dimension, FloatAnswer, ref Proceed);
+                        windowgroup.TrackTipToTipDimensionChange(tipToTipCheckDimensions, dimension, FloatAnswer, out Proceed);
                         if (Proceed)
                         {
                             windowgroup.GetFrameFromTipToTip(tipToTipCheckDimensions, tipToTipApplyDimensions, windowgroup.TipToTipType);

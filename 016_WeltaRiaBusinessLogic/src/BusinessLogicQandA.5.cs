@@ -656,7 +656,7 @@ namespace WeltaRia.BusinessLogic
         /// next regular node.  Exchanges are returned before, for some reason.
         /// </returns>
         public static IEnumerable<AnswerTag> GetTreeNodeWindowSetAndQuickCodeAnswers(NormalTreeNode normalTreeNode, ProductTreeInfo productTree,
-            List<QuickCode> quickCodes, WeltaRia.Data.MultiBrandDataAccess dataAccess)
+            List<QuickCode> quickCodes, MultiBrandDataAccess dataAccess)
         {
             // This is screwy.  We want to get the images for a particular node, but the function built to do
             // this (for years) doesn't like this node.  Make a wrapper that has the same data but that the

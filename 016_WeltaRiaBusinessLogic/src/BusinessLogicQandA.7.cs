@@ -618,7 +618,7 @@ namespace WeltaRia.BusinessLogic
 			InternalSelectedAnswer = QuestionInformation.AnswerText;
 			// AnswerText must not be null, since Equals is called on it. If several display names
 			// match, the last match becomes the selected answer.
-			List<String> displayNames = GetAvailableMeasurementEntryTypesDisplayNames(WG, WS, ConfiguratorConfig.TipToTipTypesWrapper);
+			List<String> displayNames = System.Linq.Enumerable.ToList(GetAvailableMeasurementEntryTypesDisplayNames(WG, WS, ConfiguratorConfig.TipToTipTypesWrapper));
 			foreach (String displayName in displayNames)
 			{
 				NewAnswer = new AnswerTag();

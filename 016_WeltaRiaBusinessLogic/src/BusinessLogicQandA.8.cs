@@ -351,7 +351,7 @@ namespace WeltaRia.BusinessLogic
         {
             bool DimAnswersDiffer = false;
 
-            string anstext = GetDimensionAnswerString(Dimension, Strings.AnswersDiffer, AllowMultipleAnswers: false, DimensionAnswersDiffer: ref DimAnswersDiffer, NumericDisplayParameters: NumericDisplayParameters);
+            string anstext = GetDimensionAnswerString(Dimension, Strings.AnswersDiffer, false, ref DimAnswersDiffer, NumericDisplayParameters);
 
             if (!DimAnswersDiffer)
             {

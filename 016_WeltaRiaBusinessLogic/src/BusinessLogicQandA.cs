@@ -262,7 +262,7 @@ namespace WeltaRia.BusinessLogic {
         /// Rebuilds the unit after a change. The order matters: window fill and start Ys come
         /// before the mull groups, and the mull groups come before the first draw.
         /// </summary>
-        public static void RunUpdateTheWorld(AWindowGroup windowgroup, bool lookAtWrapUnitSeparate, bool resetGrilleTruncation, bool runFillWindowsForAllWS, bool calcLimitations) {
+        public static void RunUpdateTheWorld(AWindowGroup windowgroup, bool lookAtWrapUnitSeparate = false, bool resetGrilleTruncation = false, bool runFillWindowsForAllWS = false, bool calcLimitations = true) {
             if (runFillWindowsForAllWS) {
                 foreach (AWindowset ws in windowgroup.WindowSets) {
                     ws.FillWindowsWrap();

@@ -728,8 +728,8 @@ namespace WeltaRia.BusinessLogic
                 // StackingConnectionPoints.
                 if (ePointStatus != StackingPointStatus.Disabled)
                 {
-                    int iCurY = oP.Y;
-                    int iCurX = oP.X;
+                    int iCurY = (int)oP.Y;
+                    int iCurX = (int)oP.X;
 
                     // If the next point location exceeds this point, 
                     if (iCurX < iNextPointLoc)

@@ -1136,7 +1136,7 @@ namespace WeltaRia.BusinessLogic
 		private QuestionInformation GetQuestionByIndex(RecordedChange change)
 		{
             //We are replaying the actions, so question will be a valid object.
-            QuestionInformation quest = this.QuestionSections.EnumerateQuestions().ElementAtOrDefault(change.QuestionIndex);
+            QuestionInformation quest = QuestionSectionInformation.EnumerateQuestions(this.QuestionSections).ElementAtOrDefault(change.QuestionIndex);
             // Questions are found by their position in the flattened question sections. The
             // breakout mode and the question text must also match the recording, so a shifted
             // index is caught and never answers the wrong question.
@@ -1496,7 +1496,7 @@ namespace WeltaRia.BusinessLogic
 					// snapshot but report nothing.
 					if (this.OldQASnapshots != null && !skipConflictNotifications)
 					{
-						LimitationList qaConflictNotifications = BusinessLogicQandA.GetQADifferenceMessages(this.WindowGroup, this.OldQASnapshots, newSnapshots, isStepMessages: false);
+						LimitationList qaConflictNotifications = BusinessLogicQandA.GetQADifferenceMessages(this.WindowGroup, this.OldQASnapshots, newSnapshots, false);
 						this.ConflictNotificationMessages.InsertRange(0, qaConflictNotifications);
 						this.AllMessages.InsertRange(0, qaConflictNotifications);
 					}
@@ -2595,11 +2595,11 @@ namespace WeltaRia.BusinessLogic
 				if (this._configInfo.Quote != null)
 					availablePreferences = this._configInfo.Quote.ConfiguratorPreferences;
 
-				ZALDETIA.CommonLibrary.AttributeDisplayData.GetPreferenceLookupDictionary(availablePreferences, ref dimensionPreferences, ref nondimensionPreferences, WindowGroup.DataAccess.CurrentBrandID);
+				ZALDETIA.CommonLibrary.AttributeDisplayData.GetPreferenceLookupDictionary(availablePreferences, out dimensionPreferences, out nondimensionPreferences, WindowGroup.DataAccess.CurrentBrandID);
 			}
 			else
 			{
-				_configInfo.MainDataAccess.GetPreferenceLookupDictionary(ref dimensionPreferences, ref nondimensionPreferences);
+				_configInfo.MainDataAccess.GetPreferenceLookupDictionary(out dimensionPreferences, out nondimensionPreferences);
 			}
 			this.DimensionPreferences = dimensionPreferences;
 			this.NonDimensionPreferences = nondimensionPreferences;

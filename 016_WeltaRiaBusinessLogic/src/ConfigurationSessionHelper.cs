@@ -1236,7 +1236,7 @@ namespace WeltaRia.BusinessLogic
         /// </summary>
         public static void TrackEditsForGlobalChanges(UserConfigurationChangeManager userConfigurationChanges, MultiBrandDataAccess allDataAccess,
             QuestionInformation selectedQuestionInformation, bool isTextQuestion, string textAnswerValue, bool answerWasSelected, AnswerTag answerTag,
-            AWindowGroup trackingWindowGroup, bool inSubConfigurator, bool forAssessmentConfigurator)
+            AWindowGroup trackingWindowGroup, bool inSubConfigurator, bool forAssessmentConfigurator = false)
         {
             if (userConfigurationChanges == null)
             {

@@ -302,7 +302,7 @@ namespace WeltaRia.BusinessLogic
 			oli2.LaborBucketPct = oli.LaborBucketPct;
 			oli2.LaborBucketAmt = oli.LaborBucketAmt;
 			oli2.LaborTaxable = oli.LaborTaxable;
-			oli2.SetLineItemBackorderStatus(oli.Backordered);
+			oli2.Backordered = oli.Backordered;
 			oli2.Tax1 = oli.Tax1;
 			oli2.Tax2 = oli.Tax2;
 			oli2.LastRevisionDate = oli.LastRevisionDate;

@@ -103,7 +103,7 @@ namespace WeltaRia.BusinessLogic
                         clsLineItem oCancelledLI = oStkCancelledLIs.Pop();
                         if ((oCancelledLI.POLineItem.IntegrationStatus2 || oCancelledLI.POLineItem.BookDate > DateTime.MinValue))
                         {
-                            oCancelledLI.Canceled = CanceledStatus.CANCELED;
+                            oCancelledLI.Canceled = CanceledStatus.Canceled;
                             foreach (clsLineItem oLI3 in oCancelledLI.LineItems)
                                 oStkCancelledLIs.Push(oLI3);
                         }
@@ -239,7 +239,7 @@ namespace WeltaRia.BusinessLogic
                             // The multi-level writer needs the group's BOM to be generated first.
                             // The flat writer generates the BOM itself.
                             oMWG.GenerateBOM();
-                            oLI.LineItems[Count].SpecialOrderBOM = WeltaRia.BusinessLogic.WindowGroup.GenerateMultiLevelBOMForLineItem(oMWG, false, false);
+                            oLI.LineItems[Count].SpecialOrderBOM = WeltaRia.WindowGroup.GenerateMultiLevelBOMForLineItem(oMWG, false, false);
                         }
                         else
                         {
@@ -256,7 +256,7 @@ namespace WeltaRia.BusinessLogic
                     if (wg.ParadigmPlusAppConfig.UseMultiLevelBom)
                     {
                         oMWG.GenerateBOM();
-                        ((clsLineItem)lim.LineItems[Count]).SpecialOrderBOM = WeltaRia.BusinessLogic.WindowGroup.GenerateMultiLevelBOMForLineItem(oMWG, false, false);
+                        ((clsLineItem)lim.LineItems[Count]).SpecialOrderBOM = WeltaRia.WindowGroup.GenerateMultiLevelBOMForLineItem(oMWG, false, false);
                     }
                     else
                     {
@@ -616,7 +616,7 @@ namespace WeltaRia.BusinessLogic
         {
             if (windowGroup.ParadigmPlusAppConfig.UseMultiLevelBom)
             {
-                return WeltaRia.BusinessLogic.WindowGroup.GenerateBOMXmlMulti(windowGroup.ParadigmPlusAppConfig, m_oConfigApp, windowGroup, m_bForCombinedProductSelectionAndDEC);
+                return WeltaRia.WindowGroup.GenerateBOMXmlMulti(windowGroup.ParadigmPlusAppConfig, m_oConfigApp, windowGroup, m_bForCombinedProductSelectionAndDEC);
             }
             else
             {

@@ -532,7 +532,7 @@ namespace WeltaRia.BusinessLogic
 
 
 
-        public static AWindowGroup CreateWindowGroupClone(AWindowGroup original, IDataAccess dataAccess, bool lookAtWrapUnitSeparately, bool wasLookingAtWrapUnitSeparately)
+        public static AWindowGroup CreateWindowGroupClone(AWindowGroup original, IDataAccess dataAccess, bool lookAtWrapUnitSeparately = false, bool wasLookingAtWrapUnitSeparately = false)
         {
             AWindowGroup newWG;
 

@@ -428,7 +428,7 @@ namespace WeltaRia.BusinessLogic
 
                     if (mullWindowGroup.CommonDLL.WarrantiesAssigned != null)
                     {
-                        oLI.Warranties = mullWindowGroup.CommonDLL.WarrantiesAssigned.Clone() as Warranties;
+                        oLI.Warranties = mullWindowGroup.CommonDLL.WarrantiesAssigned.Clone() as LineItemWarrantyList;
                     }
                     oLI.ExtraFields[3] = mullWindowGroup.CommonDLL.LineItemExtraField3;
                     oLI.ExtraFields[4] = mullWindowGroup.CommonDLL.LineItemExtraField4;

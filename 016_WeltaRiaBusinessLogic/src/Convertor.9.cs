@@ -383,7 +383,7 @@ namespace WeltaRia.BusinessLogic
             }
             catch (Exception ex)
             {
-                if (PKError.clsPKError.HandleError(ex)) return 0;
+                if (ZALDETIA.PKError.clsPKError.HandleError(ex)) return 0;
                 else throw;
             }
 

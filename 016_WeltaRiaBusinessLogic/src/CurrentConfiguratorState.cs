@@ -10,6 +10,9 @@ namespace WeltaRia.BusinessLogic
         ProductSelectionForChange,
         DEC,
         SelectPart,
-        NomenclatureSelection
+        NomenclatureSelection,
+        // Members the business logic names (appended).
+        NormalOperation = 6,
+        ProductSelection = 7
     }
 }

@@ -6,6 +6,8 @@ namespace WeltaRia.BusinessLogic
     public enum EUnitType
     {
         Standard,
-        Custom
+        Custom,
+        // Members the business logic names (appended).
+        enProduct = 2
     }
 }

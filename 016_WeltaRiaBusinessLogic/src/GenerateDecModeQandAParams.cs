@@ -234,13 +234,13 @@ namespace WeltaRia.BusinessLogic
             this.VisualIndicator = VisualIndicator;
         }
 
-        public SelectableUnitInformation(WeltaRia.BusinessLogic.Mull Mull, WeltaRia.BusinessLogic.VisualIndicator VisualIndicator)
+        public SelectableUnitInformation(WeltaRia.Mull Mull, WeltaRia.BusinessLogic.VisualIndicator VisualIndicator)
         {
             this.Source = Mull ?? throw new InvalidOperationException();
             this.VisualIndicator = VisualIndicator;
         }
 
-        public WeltaRia.BusinessLogic.Mull Mull
+        public WeltaRia.Mull Mull
         {
             get
             {
@@ -250,7 +250,7 @@ namespace WeltaRia.BusinessLogic
                 {
                     throw new InvalidOperationException();
                 }
-                return (WeltaRia.BusinessLogic.Mull) Source;
+                return (WeltaRia.Mull) Source;
             }
         }
 

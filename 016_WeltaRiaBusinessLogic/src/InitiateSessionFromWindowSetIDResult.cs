@@ -13,6 +13,8 @@ namespace WeltaRia.BusinessLogic
         InvalidWindowSet,
         WindowSetNotPresentInProductTree,
         CouldNotSetSpecifiedNumberWide,
-        CouldNotAnswerAllLayoutQuestions
+        CouldNotAnswerAllLayoutQuestions,
+        // Members the business logic names (appended).
+        NoError = 6
     }
 }

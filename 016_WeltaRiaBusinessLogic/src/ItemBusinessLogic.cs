@@ -189,7 +189,7 @@ namespace WeltaRia.BusinessLogic
 		/// <returns>TreeNodeList</returns>
 		public TreeNodeList GetProductTree(string token, bool loadWindowsetsIntoTree, 
 			bool pruneTreeNodesWithoutWindowsets, bool useBrandIDAsTreeID, IDictionary<int, HashSet<int>> permissibleWindowsetsPerBrand,
-			bool enableMyFavorites, bool ignoreBrandsWithNoPermissibleWindowSets, int selectedGpsLeafNodeID)
+			bool enableMyFavorites, bool ignoreBrandsWithNoPermissibleWindowSets, int selectedGpsLeafNodeID = 0)
 		{
 			//Nomenclature brands create the first element in the tree (should always return at least one node - the root
 			List<Tuple<int, TreeNodeList>> productSelectionTrees = new List<Tuple<int, TreeNodeList>>();

@@ -122,6 +122,21 @@ namespace WeltaRia.BusinessLogic
         NonemclatureBrandFilter = 800,
         
         StackingType = 900,
-        CenterStacked= 901
+        CenterStacked= 901,
+        // Members the business logic names (appended).
+        BaseProduct = 902,
+        HorizontalProduct = 903,
+        MullCustomValueQuestion = MullCustomValue,
+        MullValueQuestion = MullValue,
+        None = 906,
+        ProductCategoryQuestion = 907,
+        ProductNomenclature = 908,
+        ProductNomenclatureBrand = 909,
+        ProductTypeQuestion = 910,
+        VerticalProduct = 911,
+        WindowGroupModifiedTipToTipDimension = 912,
+        WindowGroupTipToTipMeasurementValue = 913,
+        WindowSetRODimension = 914,
+        WindowSetTipToTipMeasurementValue = 915
     }
 }

@@ -256,7 +256,7 @@ namespace WeltaRia.BusinessLogic
                         }
 
                         // if this question requires auto advance to stop, set it as the target step
-                        if (BusinessLogicQandA.StopAtQuestionForAutoAdvance(question, considerMullExtensibilityParents: true, forceUnviewed: false))
+                        if (BusinessLogicQandA.StopAtQuestionForAutoAdvance(question, true, false))
                         {
                             result = question;
                             stepResult = stepInfo;
@@ -266,7 +266,7 @@ namespace WeltaRia.BusinessLogic
                         {
                             foreach (var subQ in question.SubQuestions)
                             {
-                                if (BusinessLogicQandA.StopAtQuestionForAutoAdvance(subQ, considerMullExtensibilityParents: true, forceUnviewed: false))
+                                if (BusinessLogicQandA.StopAtQuestionForAutoAdvance(subQ, true, false))
                                 {
                                     result = subQ;
                                     stepResult = stepInfo;

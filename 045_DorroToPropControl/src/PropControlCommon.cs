@@ -451,6 +451,20 @@ namespace DorroTo.PropControl
         DropDownCheckBox,
         Unknown,
         StringType = EditText, TextBox = EditText,
+        Generic = EditText,
+        ptString = EditText,
+        ptList = DropList,
+        String = EditText, StringList = DropList,
+        // Members the business logic names (appended).
+        Combo = 13,
+        ComboPlus = 14,
+        Date = 15,
+        DateTime = 16,
+        General = 17,
+        Integer = 18,
+        List = 19,
+        PickList = 20,
+        TextSelect = 21
     }
     public enum PropDataType
     {

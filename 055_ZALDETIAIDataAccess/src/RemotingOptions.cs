@@ -121,7 +121,8 @@ namespace ZALDETIA.IDataAccess
         LockedByOrderProcessing = LockedForOrderProcessing,
         LockedByOther = LockedByAnotherUser,
         NotSpecified = NoReasonGiven,
-        LockedInDatabaseAndForProcessing = 18
+        LockedInDatabaseAndForProcessing = 18,
+        Locked = 19
     } // End of enum LockReason
 
     /// <summary>

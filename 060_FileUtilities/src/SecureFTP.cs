@@ -24,7 +24,8 @@ namespace FileUtilities
             None = 0,
             Socks4 = 1,
             Socks5 = 2,
-            Http = 3
+            Http = 3,
+            HttpConnect = Http
         }
 
 

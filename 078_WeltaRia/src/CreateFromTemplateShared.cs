@@ -154,7 +154,7 @@ namespace WeltaRia
             }
             else if (oAppObject.NetworkIsAvailable)
             {
-                oAppObject.RemoteDataAccess.GetTemplateByQuoteID(sourceQuote.QuotationID, ref oTemplate);
+                oAppObject.RemoteDataAccess.GetTemplateByQuoteID(sourceQuote.QuotationID, out oTemplate);
                 oAppObject.RemoteDataAccess.GetTemplateInfo(oTemplate.ID, ref oTemplateInfo);
             }
 

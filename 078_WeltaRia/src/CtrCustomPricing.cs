@@ -9,7 +9,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
 using WeltaRia;
-using WeltaRia.Quotation;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.User;
 
@@ -208,7 +207,7 @@ namespace WeltaRia
 
                 // The return value says whether the line has more than one retention. The
                 // percentage comes back by ref, and the label then reads as a net value.
-                m_bMultipleRetentions = m_oLineItem.GetRetentionPercentage(ref m_fRetentionPct);
+                m_bMultipleRetentions = m_oLineItem.GetRetentionPercentage(out m_fRetentionPct);
                 m_fRetentionPct = (float)Math.Round((double)m_fRetentionPct, 6);
 
                 // This tests the IgnorePricingOptions bit. Only clsLineItem lines carry the
@@ -762,7 +761,7 @@ namespace WeltaRia
 					string err_message = String.Empty;
 					if ( ( bOkay = PricingShared.ValidateMargin( m_oQuote.ClientID, m_oQuote.TwoStepCompanyID, m_oDataAccess,
                         m_oLineItem, true, m_oQuote.MarkupType, m_dMarkupPct, m_dMarkupAmt,
-						ref err_message, m_oQuote.MarkupTypeFromDealerPoint ) ) == false )
+						out err_message, m_oQuote.MarkupTypeFromDealerPoint ) ) == false )
 					{
 						// One of the two markups is below minimum margin
 						// so show an error message

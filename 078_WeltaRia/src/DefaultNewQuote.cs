@@ -57,14 +57,14 @@ namespace WeltaRia
 		System.Guid gUserID;
 
 		clsQuotation oQuote;
-		ApplicationPrefs.ApplicationPrefs oApplicationPreferences;
+		ZALDETIA.ApplicationPrefs.ApplicationPrefs oApplicationPreferences;
 		ApplicationObject.clsApplicationObject m_oAppObject;
 		AProgrammingPoints m_oProgrammingPoints;
 		string m_sClientColumnHeader = "";
 		string m_sStateColumnHeader = "";
 		string m_sZipColumnHeader = "";
 		bool bCanAddClient;
-		IDataAccess.IDataAccess oDataAccess;
+		ZALDETIA.IDataAccess.IDataAccess oDataAccess;
 		bool m_bLockProjectAndQuote;
 		bool bManufacturer;
 		Icon AppIcon;
@@ -1766,7 +1766,7 @@ namespace WeltaRia
 			}
 		}
 
-		public ApplicationPrefs.ApplicationPrefs ApplicationPreferences
+		public ZALDETIA.ApplicationPrefs.ApplicationPrefs ApplicationPreferences
 		{
 			get
 			{

@@ -8,7 +8,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
 using WeltaRia.ProgrammingPoints;
-using ZALDETIA.CommonLibrary.Logging;
 using WeltaRia.CenterpointQuoteControlsResources;
 
 namespace WeltaRia
@@ -588,9 +587,9 @@ namespace WeltaRia
                         , false
                         , this.m_bApplyDiscountEvenThoughOverriddenDealerPrice
                         , PriceModOverrideType.DealerPriceOverride
-                        , QuoteCustomerDiscount: QuoteCustomerDiscount
-                        , CanUpdateQuoteCustomerDiscount: CanUpdateQuoteCustomerDiscount ?? false
-                        , AdditionalFixDiscountMarkupContinueOnFirstError: m_oAppObject.AppConfig.DiscountUserEnteredParts
+                        , quoteDiscount: QuoteCustomerDiscount
+                        , canUpdateQuoteDiscount: CanUpdateQuoteCustomerDiscount ?? false
+                        , quoteDiscountIncludesUserEnteredParts: m_oAppObject.AppConfig.DiscountUserEnteredParts
                     ) && priceChanges.LIsWithDealerPriceChange.Count > 0)
                     {
                         // DiscountEntered is set only when the dealer fields were applied and at
@@ -636,10 +635,10 @@ namespace WeltaRia
                     , m_oLineItem
                     , false
                     , m_oQuote.MarkupType
-                    , new double?(this.m_fDiscountPct / 100)
-                    , new double?(this.m_fDiscountAmt)
-                    , ref sErrorMessage
-                    , QuoteMarkupTypes: MarkupTypes.DML_MARKUP_DISCOUNT
+                    , this.m_fDiscountPct / 100
+                    , this.m_fDiscountAmt
+                    , out sErrorMessage
+                    , markupTypeFromDealerPoint: MarkupTypes.DML_MARKUP_DISCOUNT
                 ))
                 {
                     MessageBox.Show(sErrorMessage, CenterpointQuoteControlsResources.Strings.Invalid + this.m_oQuote.MarkupType.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Error); ;

@@ -223,7 +223,7 @@ namespace WeltaRia
             {
                 var oBitmapImage = new BitmapImage();
                 oBitmapImage.BeginInit();
-                oBitmapImage.StreamSource = ImageHelpers.CreateImage(favorite);//stream
+                oBitmapImage.StreamSource = ZALDETIA.CommonLibrary.UI.ImageHelpers.CreateImage(favorite);//stream
                 oBitmapImage.EndInit();
                 imgPreviewImage.Source = oBitmapImage;
             }

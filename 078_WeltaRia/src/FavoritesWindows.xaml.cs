@@ -208,7 +208,7 @@ namespace WeltaRia
                 string clientName = string.Empty;
                 // The non-manufacturer lookup fills the name by ref. If the call does not set it,
                 // the name stays empty, and saving is then blocked until a client is picked.
-                m_oAppObject.RemoteDataAccess.GetClientName(m_oAppObject.User.ClientDefaultID, ref clientName);
+                m_oAppObject.RemoteDataAccess.GetClientName(m_oAppObject.User.ClientDefaultID, out clientName);
                 m_oFavorite.ClientName = clientName;
             }
         }
@@ -268,7 +268,7 @@ namespace WeltaRia
                 m_UserAction == FavoriteActions.NewFavorite || m_UserAction == FavoriteActions.SaveFavoriteAdmin)
             {
                 // The clients are loaded through the remote source even for manufacturer users.
-                m_oAppObject.RemoteDataAccess.GetUsersToClients(ref m_UserClients, m_oAppObject.User.UserID);
+                m_oAppObject.RemoteDataAccess.GetUsersToClients(out m_UserClients, m_oAppObject.User.UserID);
 
                 m_FavoriteProductView.Initialize(m_oFavorite);
 

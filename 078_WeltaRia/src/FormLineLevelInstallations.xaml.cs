@@ -7,7 +7,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.GeneralUI;
 
-using ZALDETIA.Language;
 
 
 namespace WeltaRia

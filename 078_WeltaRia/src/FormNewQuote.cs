@@ -7,7 +7,6 @@ using System.Reflection;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Events;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.HelperClasses;

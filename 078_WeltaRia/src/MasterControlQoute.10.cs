@@ -7,46 +7,25 @@ using System.Drawing.Imaging;
 using System.Reflection;
 using System.Windows.Forms;
 
-using ZALDETIA.AdministrativeFunctions;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonUI;
-using ZALDETIA.ConfiguratorLib;
-using ZALDETIA.DealerVendorControl;
-using ZALDETIA.DVTable;
 
-using ZALDETIA.ExtraPricing;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.HelperClasses;
-using ZALDETIA.ManagedAccessories;
-using ZALDETIA.NewQuoteQuestions;
-using ZALDETIA.PriceMod;
-using ZALDETIA.PriceModsDiscounts;
-using ZALDETIA.ProgrammingPoints;
-using ZALDETIA.QuoteInformation;
 using ZALDETIA.QuoteManagement;
-using ZALDETIA.ScheduleStatus;
-using ZALDETIA.SpecialOrderControl;
 using ZALDETIA.StockUnitConfigurator;
 using ZALDETIA.User;
 
-using ZALDETIA.WebCommon.Helpers;
 
 using Button = System.Windows.Forms.Button;
 using CheckBox = System.Windows.Forms.CheckBox;
 using Exception = System.Exception;
 using MenuItem = System.Windows.Forms.MenuItem;
 using TextBox = System.Windows.Forms.TextBox;
-using ListBox = ZALDETIA.GeneralUI.ListBox;
 using HorizontalAlignment = System.Windows.Forms.HorizontalAlignment;
-using ZALDETIA.WebCommon;
 using WeltaRia.WebCommon;
-using WeltaRia.EnumsConstants;
-using ZALDETIA.Services;
 using WeltaRia;
 using WeltaRia.CenterpointQuoteControlsResources;
-using ZALDETIA.Services.RemotePricing;
-using WeltaRia.Helpers;
 using System.Windows.Input;
 using Keyboard = System.Windows.Input.Keyboard;
 using ComboBox = System.Windows.Forms.ComboBox;

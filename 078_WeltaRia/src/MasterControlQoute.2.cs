@@ -1,15 +1,10 @@
 namespace WeltaRia
 {
     using ZALDETIA.CommonLibrary;
-    using ZALDETIA.CommonLibrary.Component;
     using ZALDETIA.CommonLibrary.Quotation;
     using ZALDETIA.CustomUIFramework.Events;
     using ZALDETIA.HelperClasses;
     using CenterpointQuoteControls;
-    using DealerVendor;
-    using ICustomContactSearch;
-    using LineItemControl;
-    using ProgPointMgr;
     using System;
     using System.Collections;
     using System.ComponentModel;

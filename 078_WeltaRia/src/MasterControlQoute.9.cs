@@ -10,14 +10,11 @@ namespace WeltaRia
     using TenTec.Windows.iGridLib;
 
     using CommonLibrary;
-    using DorroTo.Contacts;
     using WeltaRia.ProgrammingPoints;
     using WeltaRia.CenterpointQuoteControlsResources;
     using System.Windows.Documents;
-    using POMaster;
     using ZALDETIA.CommonLibrary.Quotation;
     using System.Threading;
-    using DorroTo.Renderer;
     using ZALDETIA.HelperClasses;
     using QuoteManagement;
     using DorroTo.LineItemControl;

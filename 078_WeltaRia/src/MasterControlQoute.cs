@@ -1,10 +1,6 @@
-using ZALDETIA.CommonLibrary.CPQProduct;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.TouchQuote;
 using DorroTo.LineItemControl;
 using ZALDETIA.CustomUIFramework;
-using WeltaRia.Controls;
-using WeltaRia.LineItems;
 using WeltaRia.ProgrammingPoints;
 using System;
 using System.Collections;
@@ -25,12 +21,14 @@ namespace WeltaRia
         private ZALDETIA.ICustomLineData.ICustomLineData customLineItemData;
         private WeltaRia.ProgrammingPoints.AProgrammingPoints m_oProgrammingPoints;
 
-        private bool DeferredDisplayQuoteRequired { get; set; }
+        // Backing fields of the deferred-request flags (.2 holds the properties, under m_oDeferredLocker).
+        private readonly object m_oDeferredLocker = new object();
+        private bool m_bDeferredDisplayQuoteRequired;
 
 
         //	Bug # : 61779 , Changes done for Project 268
         //	Bug # : 62424 , Changes done for Project 276
-        private bool DeferredOpenFromOrderHoldForm { get; set; }
+        private bool m_bDeferredOpenFromOrderHoldForm;
 
         private bool bDragNDropInside = false;
         private bool bResetNumberAfterDelete = false;

@@ -7,7 +7,6 @@ using System.Reflection;
 using ZALDETIA;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Products;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CenterpointUI;
 using ZALDETIA.HelperClasses;
@@ -15,8 +14,6 @@ using WeltaRia.ProgrammingPoints;
 using ZALDETIA.User;
 using System.Data.SqlClient;
 using DorroTo.LineItemControl;
-using ZALDETIA.CommonLibrary.CachedLists;
-using ZALDETIA.CommonLibrary.ReportsCommon;
 using ZALDETIA.CommonLibrary.PerformanceData;
 
 namespace WeltaRia
@@ -47,8 +44,6 @@ namespace WeltaRia
         public delegate void OnLaunchTrackingHandler(string quoteNumber, string workOrderNumber);
         public delegate void OnUpdateServiceOrderHandler();
         public delegate void OnAddCashDepositHandler(ref bool isValid);
-        public ProgrammingPoints.OnRefreshLinesHander OnRefreshLines { get; set; }
-        public ProgrammingPoints.OnCalculateSetupCharges CalculateSetupCharges { get; set; }
 
         #region Performance Data Methods
 

@@ -320,7 +320,7 @@ namespace WeltaRia
             get { return this.m_oQuote; }
 		}
 
-        public ApplicationPrefs.ApplicationPrefs ApplicationPreferences
+        public ZALDETIA.ApplicationPrefs.ApplicationPrefs ApplicationPreferences
         {
             get { return this.m_oAppObject.User.ApplicationPreferences; }
             set { }

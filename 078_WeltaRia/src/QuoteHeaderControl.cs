@@ -5,14 +5,11 @@ using System.Drawing;
 using System.Windows.Forms;
 using System.Collections;
 using ZALDETIA.QuoteDataControl;
-using ZALDETIA.ApplicationDataControl;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 
 
-using ZALDETIA.OldParadigm;
-using ZALDETIA.OldParadigm.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.IASIQuoteHeader;
 using ZALDETIA.IDataAccess;
@@ -34,7 +31,7 @@ namespace WeltaRia
         #region Events
 
         public delegate void OnChangeClientHandler(Guid gOldClientID, clsQuotation Quote);
-        public event IASIQuoteHeader.OnChangeClientHandler ChangeClient = null;
+        public event ZALDETIA.IASIQuoteHeader.OnChangeClientHandler ChangeClient = null;
 
         public delegate void OnQuoteSetDirtyHandler(bool fHeavy, clsQuotation oQuote);
         /// <summary>
@@ -55,7 +52,7 @@ namespace WeltaRia
         public delegate void ShippingName6Up(string shname, clsQuotation oQuote);
         public event ShippingName6Up ShippingName5Up = null;
 
-        public event IASIQuoteHeader.OnChangeBusinessSegmentHandler BusinessSegmentChanged;
+        public event ZALDETIA.IASIQuoteHeader.OnChangeBusinessSegmentHandler BusinessSegmentChanged;
         public event OnProjectSearchHandler ProjectSearch = null;
         public event ProjectData.OnChangeProjectHandler ProjectChanged = null;
 
@@ -119,8 +116,8 @@ namespace WeltaRia
 
         private System.Windows.Forms.UserControl quoterHeaderDealerControl1 = null;
 
-        private IASIQuoteHeader.IASIQuoteHeader quoteHeaderDealerInterface = null;
-        private IASIQuoteHeader.IASIQuoteHeaderExtra quoteHeaderExtraInterface = null;
+        private ZALDETIA.IASIQuoteHeader.IASIQuoteHeader quoteHeaderDealerInterface = null;
+        private ZALDETIA.IASIQuoteHeader.IASIQuoteHeaderExtra quoteHeaderExtraInterface = null;
 
 
         private ZALDETIA.ApplicationObject.clsApplicationObject appObject = null;
@@ -463,7 +460,7 @@ namespace WeltaRia
         /// This method takes the current quote info and sends it to the quote header for updates based on qhxml
         /// </summary>
         /// <param name="oQuote"></param>
-        public void UpdateQuoteHeader(clsQuotation oQuote, IDataAccess.IDataAccess oDataAccess, bool bForCopy)
+        public void UpdateQuoteHeader(clsQuotation oQuote, ZALDETIA.IDataAccess.IDataAccess oDataAccess, bool bForCopy)
         {
             m_oQuote = oQuote;
             quoteHeaderDealerInterface.Quote = oQuote;

@@ -46,7 +46,7 @@ namespace WeltaRia
 		private System.Windows.Forms.Label lblContact;
 		private ZALDETIA.CommonLibrary.Quotation.clsQuotation moQuote;
 		private ZALDETIA.ApplicationObject.clsApplicationObject oAppObject;
-		private IDataAccess.IDataAccess oDataAccess;
+		private ZALDETIA.IDataAccess.IDataAccess oDataAccess;
 		private bool m_bTwoStepUser;
 		private bool m_bQuoteDataHere;
 		private bool m_bHideContactInformation;
@@ -63,7 +63,7 @@ namespace WeltaRia
 		private bool m_IsAlreadyLoaded = false;
 		private CommonLibrary.DealerCustomerPaymentTerm m_oQueuedDefaultPayTerm;
 		private WeltaRia.ProgrammingPoints.AProgrammingPoints m_oProgrammingPoints;
-		private NameValue.clsNamefValueList m_oPreviousBrandDiscounts;
+		private ZALDETIA.CommonLibrary.NameValue.clsNamefValueList m_oPreviousBrandDiscounts;
 		private string m_sCustomerContactIntegrationID = "";
 		private bool m_bDoNotValidateContactAtSave = false;
 		private Contacts.clsContacts cContacts = null;

@@ -6,7 +6,6 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Quotation.Pricing;
 using ZALDETIA.HelperClasses;
 using ZALDETIA.IDataAccess;
 using WeltaRia.ProgrammingPoints;
@@ -39,7 +38,7 @@ namespace WeltaRia
         private clsApplicationObject m_oAppObject;
         private AProgrammingPoints m_oProgrammingPoints;
         private bool m_bTwoStepUser;
-        private IDataAccess.IDataAccess m_oDA;
+        private ZALDETIA.IDataAccess.IDataAccess m_oDA;
         private float m_fCustomerDiscount;
         private CustomSetupChargeList m_listCustomManualSetupCharges;
 

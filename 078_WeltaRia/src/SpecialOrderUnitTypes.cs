@@ -548,7 +548,7 @@ namespace WeltaRia
 			// the chosen unit types.
 			oLI.ExtraData = GenerateExtraData();
 
-			ConfiguratorStructList alConfigurator = oQuote.App.RemoteDataAccessSQL.GetAllConfigurators(true);
+			ConfiguratorStructList alConfigurator = AppObject.RemoteDataAccessSQL.GetAllConfigurators(true);
 			Hashtable htConfigList = new Hashtable();
 			foreach(ConfiguratorStruct cs in alConfigurator)
 			{
@@ -568,7 +568,7 @@ namespace WeltaRia
 					}
 				}
 
-				cc = new CallConfigurator(oConfigStruct, oQuote.App,null, oQuote, htConfigList);
+				cc = new CallConfigurator(oConfigStruct, AppObject,null, oQuote, htConfigList);
 				cc.ParentWindowHandle = this.Handle;
 			}
 

@@ -5,10 +5,7 @@ using ZALDETIA;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.NewQuoteClasses;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.GeneralLib;
-using ZALDETIA.CentralizedContactsClasses;
 
 namespace WeltaRia
 {

@@ -5,11 +5,8 @@ using System.Windows.Forms;
 using ZALDETIA;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.GeneralLib;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.CentralizedContactsClasses;
-using DorroTo.Quotation;
 
 namespace WeltaRia
 {

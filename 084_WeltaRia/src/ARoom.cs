@@ -58,7 +58,7 @@ public abstract class ARoom : MarshalByRefObject, IDisposable
     public abstract System.Collections.ArrayList GetPrimeContainers();
 
     public abstract System.Collections.ArrayList GetPrimeContainers(DrawingSection ds,
-         bool DoDraw, bool DrawWalls);
+         bool DoDraw, bool DrawWalls = true);
 
     public abstract PrimeContainer oPC
     {

@@ -191,7 +191,7 @@ namespace WeltaRia
         /// a line item in an old quote with a new quote, since the IDs of the mullwindowgroups need to match for level mull stacks so when
         /// this method is used for the new window group, they need to be reset with the original IDs when the quote was created (not the new
         /// quote's IDs).</param>
-        public abstract void ResetIDs(List<Guid> topLevelMullWindowGroupIDsToTrack, List<Guid> newTopLevelMullWindowGroupIDs);
+        public abstract void ResetIDs(List<Guid> topLevelMullWindowGroupIDsToTrack = null, List<Guid> newTopLevelMullWindowGroupIDs = null);
 
         public abstract void CopyLineItemInfoOnBrandChange(AWindowGroup original);
 
@@ -226,8 +226,8 @@ namespace WeltaRia
         /// CalculateHashCode, and RecalculateGrouping controls whether mull groupings are rebuilt
         /// before writing.
         /// </summary>
-        public abstract string GetSerialization(bool LookAtWrapUnitSeparately, int PKVersion, bool forHashCode,
-                                                bool RecalculateGrouping);
+        public abstract string GetSerialization(bool LookAtWrapUnitSeparately, int PKVersion, bool forHashCode = false,
+                                                bool RecalculateGrouping = false);
         /// <summary>
         /// This overload adds boneyard matching controls: a matching level and whether mulls take
         /// part in the match.
@@ -287,7 +287,7 @@ namespace WeltaRia
         /// Builds and returns groupings. The mullWindowGroups property, by contrast, holds a stored
         /// list that can be set.
         /// </summary>
-        public abstract MullWindowGroupList GetMullWindowGroups(bool LookAtWrapUnitSeparately);
+        public abstract MullWindowGroupList GetMullWindowGroups(bool LookAtWrapUnitSeparately = false);
 
         public abstract MullWindowGroupList aMullWindowGroups { get; }
         public abstract MullWindowGroupList mullWindowGroups { get; set; }
@@ -303,7 +303,7 @@ namespace WeltaRia
         /// <summary>
         /// Recomputes mull window groups in place. Subclasses then call OnMullGroupsGenerated.
         /// </summary>
-        public abstract void CalcMullWindowGroups(bool LookAtWrapUnitSeparately); // For core questions
+        public abstract void CalcMullWindowGroups(bool LookAtWrapUnitSeparately = false); // For core questions
         public abstract void QuestionChange(Question orig, Question newquestion);
         /// <summary>
         /// Obsolete with error set to false only warns. The old overloads still compile, but record
@@ -347,7 +347,7 @@ namespace WeltaRia
         /// </summary>
         public abstract ArrayList CalcAllLimitations(bool LookAtWrapUnitSeparately, bool GenerateMullWindowGroups, bool Edit, bool RunPKLogic);
         public abstract ArrayList CalcAllLimitations(bool LookAtWrapUnitSeparately, bool GenerateMullWindowGroups, bool Edit);
-        public abstract ArrayList CalcAllLimitations(bool LookAtWrapUnitSeparately, bool GenerateMullWindowGroups);
+        public abstract ArrayList CalcAllLimitations(bool LookAtWrapUnitSeparately, bool GenerateMullWindowGroups = false);
 
         public abstract LimitationList CalcCustomInclusionLimitations();
 
@@ -588,6 +588,18 @@ namespace WeltaRia
         public abstract string CategoryCode { get; set; }
 
         public abstract ArrayList LineColors { get; set; }
+
+        /// <summary>
+        /// Set when the user gave the group's objects an accent color other than the defaults; a
+        /// brand change then puts the colors back (ResetObjectColorsToDefault).
+        /// </summary>
+        public bool AccentColorChanged { get; set; }
+
+        /// <summary>Puts the objects' colors back to the defaults and clears AccentColorChanged.</summary>
+        public virtual void ResetObjectColorsToDefault()
+        {
+            AccentColorChanged = false;
+        }
 
 
         public abstract bool ComputingPricingForDisplay { get; set; }

@@ -107,7 +107,7 @@ namespace WeltaRia
 		public abstract void GetSerialization(PKSerializationParams serParams, XmlWriter myXmlTextWriter);
 		public abstract PointList StackingConnectionPoints { get; set; }
 		public abstract void LoadStandardSerialization(string windowsetserialization, bool CreateMullWindowGroupsAfterCreatingWindows, Standard s);
-		public abstract string LoadSerialization(string windowsetserialization, bool CheckPKUpdate);
+		public abstract string LoadSerialization(string windowsetserialization, bool CheckPKUpdate = false);
 		public abstract string LoadSerialization(string windowsetserialization, bool CheckPKUpdate, clsPreferencesList oPrefs);
 		public abstract string LoadSerialization(XmlNode windowsetnode, bool CheckPKUpdate);
 		public abstract bool ContainsWindow(WindowList alWindows);

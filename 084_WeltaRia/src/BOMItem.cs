@@ -13,6 +13,12 @@ namespace WeltaRia
         public string Name { get; set; }
         public string Value { get; set; }
 
+        /// <summary>The manufacturing BOM items of this line (the list itself holds them).</summary>
+        public System.Collections.IList MBOMItems
+        {
+            get { return this; }
+        }
+
         public MBOMItem addMBomItem(string number, float value)
         {
             MBOMItem m = new MBOMItem(number, value);

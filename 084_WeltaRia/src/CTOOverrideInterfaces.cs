@@ -437,7 +437,12 @@ namespace WeltaRia
             /// <summary>
             /// Copied windows for a single unit to be stacked
             /// </summary>
-            CopyAndMullSingleUnit
+            CopyAndMullSingleUnit,
+            // Members the business logic names (appended).
+            CopyUnit = 3,
+            MultipleMulls = 4,
+            Normal = 5,
+            UseExistingSettings = 6
         }
 
         #endregion //Nested Types

@@ -43,6 +43,18 @@ namespace WeltaRia
         }
 
         /// <summary>The first dimension of that measurement type, or null.</summary>
+        /// <summary>The visible dimensions, in list order.</summary>
+        public DimensionList VisibleDimensions
+        {
+            get
+            {
+                DimensionList visible = new DimensionList();
+                foreach (Dimension dimension in this)
+                    if (dimension.Visible) visible.Add(dimension);
+                return visible;
+            }
+        }
+
         public Dimension FindByType(MeasurementTypes measurementType)
         {
             foreach (Dimension dimension in this)

@@ -2,11 +2,49 @@ namespace WeltaRia
 {
     /// <summary>
     /// One section of a drawing: which DrawMe number draws it, and whether it draws into the
-    /// object's primary prime container.
+    /// object's primary prime container. The library lists the sections a window group offers; each
+    /// has a display name and order, whether it is saved to the line item (and is the line's primary
+    /// drawing), and what kind of picture it is (3D, web 3D, parametric, a product photo).
     /// </summary>
     public class DrawingSection
     {
+        public DrawingSection()
+        {
+        }
+
+        public DrawingSection(int drawMeNumber, string displayName, bool saveToLineItem, bool primaryOnLineItem)
+        {
+            DrawMeNumber = drawMeNumber;
+            DisplayName = displayName;
+            SaveToLineItem = saveToLineItem;
+            PrimaryOnLineItem = primaryOnLineItem;
+        }
+
         public int DrawMeNumber { get; set; }
         public bool DrawsIntoPrimaryPC { get; set; }
+        public string DisplayName { get; set; }
+        public int DisplayOrder { get; set; }
+        public bool SaveToLineItem { get; set; }
+        public bool PrimaryOnLineItem { get; set; }
+        public bool Is3D { get; set; }
+        public bool IsWeb3D { get; set; }
+        public bool RunParametric { get; set; }
+        /// <summary>A photo of the product rather than a drawing of the configuration.</summary>
+        public bool IsProductPhoto { get; set; }
+        /// <summary>The detail drawing the section shows, for detail drawings.</summary>
+        public int DetailsDrawingsID { get; set; }
+        /// <summary>The units the drawing shows, as written on the line item's drawing.</summary>
+        public string WindowDisplayString { get; set; }
+
+        /// <summary>The application's default drawing: DrawMe number 0, saved to the line item.</summary>
+        public static DrawingSection GetApplicationDefault(string displayName, int displayOrder)
+        {
+            return new DrawingSection(0, displayName, true, false) { DisplayOrder = displayOrder, DrawsIntoPrimaryPC = true };
+        }
+
+        public override string ToString()
+        {
+            return DisplayName;
+        }
     }
 }

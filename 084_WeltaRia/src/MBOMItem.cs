@@ -10,5 +10,7 @@ namespace WeltaRia
 
         public string Number { get; set; }
         public float Value { get; set; }
+        /// <summary>The item's number, by the name the BOM output writes it under.</summary>
+        public string ID { get { return Number; } set { Number = value; } }
     }
 }

@@ -125,8 +125,139 @@ namespace WeltaRia
         public string ExteriorGrilleName { get; set; } = "Exterior";
         public string BetweenGlassGrilleName { get; set; } = "Between Glass";
         public Color DrawingLineColorInsteadOfWhite { get; set; } = Color.White;
+        // Settings the configurator screens (165 WeltaRia.UI) read.
+        public bool AutoAdvanceToAnyProperty { get; set; }
+        public bool CompressTreeOnCustomItems { get; set; }
+        public string CopyAndMullGroupedUnitsRadioText { get; set; }
+        public string CopyAndMullGroupedUnitsRadioToolTip { get; set; }
+        public string CopyAndMullSingleUnitRadioText { get; set; }
+        public string CopyAndMullSingleUnitRadioToolTip { get; set; }
+        public string MullNewUnitRadioText { get; set; }
+        public string MullNewUnitRadioToolTip { get; set; }
+        public string IntegralUnitsNote { get; set; }
+        /// <summary>The drawings' highlight (the render control's own defaults: red, opaque, window fill in the hot color).</summary>
+        public Color DrawingHighlightColor { get; set; } = Color.Red;
+        public Color NonConfiguratorDrawingHighlightColor { get; set; } = Color.Red;
+        public byte DrawingUnhighlightOpacity { get; set; } = 255;
+        public DorroTo.RenderControl.Primes.WindowFillOptions DrawingWindowFillOption { get; set; }
+        public Color DrawingWindowFillInnerColor { get; set; } = Color.White;
+        public Color DrawingWindowFillOuterColor { get; set; } = Color.Blue;
+        public bool DrawingWindowFillWithHotColor { get; set; } = true;
+        public bool ExpandProductTree { get; set; }
+        public bool FilterQuickCodesByProductTree { get; set; }
+        public bool LoadAllBrandsIntoProductTree { get; set; }
+        public bool HideMullsOnStackingScreen { get; set; }
+        public int InfoLinkPopUpHeight { get; set; }
+        public int InfoLinkPopUpWidth { get; set; }
+        /// <summary>The most rows the side-by-side form offers; -1 keeps the form's own maximum.</summary>
+        public int SideBySideMaxHeight { get; set; } = -1;
+        public bool UseGraphicDec { get; set; }
+        public bool UseGrayBackgroundForLockedFields { get; set; }
         public Color DrawingBackgroundColor { get; set; } = Color.Black;
         public CalculateStartYsVersions CalculateStartYsVersion { get; set; }
         public ZALDETIA.CommonLibrary.Brands.BrandList Brands { get; set; }
+        // Settings the business logic (016) reads.
+        public bool AddSideBySide { get; set; }
+        public bool AllowAddForKeepSizeWG { get; set; }
+        public bool AllowCopyAndMull { get; set; }
+        public bool AllowGrilleBarTruncation { get; set; }
+        public bool AllowResizingOfStackedUnits { get; set; }
+        public bool AllowSpecialOrderLineBOMEdit { get; set; }
+        public bool AllowSyncingByCallSize { get; set; }
+        public bool AlwaysShowRODimensions { get; set; }
+        public bool ApplyPreferencesBeforeCopyQuestions { get; set; }
+        public bool CalculateCost { get; set; }
+        public bool CalculateDPRatings { get; set; }
+        public bool CalculatePKLimitationsOnceWhenConvertWindowGroup { get; set; }
+        public bool CanViewQAScriptHistory { get; set; }
+        public bool DisableChangeButton { get; set; }
+        public bool DisableChangeButtonForBookedOrOrderedQuotes { get; set; }
+        public bool DisableDefaultIcon { get; set; }
+        public bool DisableSpecialOrderCheckboxOnOrder { get; set; }
+        public bool DisplayUnansweredAnswer { get; set; }
+        public bool DrawMullWindowGroupsWhenProcessingWindowGroupings { get; set; }
+        public bool EachBrandUsesSeparateNodeInProductTree { get; set; }
+        public bool EmptyWindowGroupsAreCustomProcess { get; set; }
+        public bool Enable3DParametricDrawings { get; set; }
+        public bool EnableGuidedProductSelection { get; set; }
+        public bool EnableSelectiveAnswerImageHover { get; set; }
+        public bool FilterQuickCodesByBrand { get; set; }
+        public bool ForceDiffersForTouchQuote { get; set; }
+        public bool GenerateNewDescriptionForSpecialOrderUpdates { get; set; }
+        public bool HideCommentRoomField { get; set; }
+        public bool HideMullUnit { get; set; }
+        public bool HideStackingRules { get; set; }
+        public bool HideWindowsetNumberOnSelectionForm { get; set; }
+        public bool KeepSpecialOrderEstimates { get; set; }
+        public bool LetPKSetCommentRoomField { get; set; }
+        public bool LookAtWrapSeperatlyForBOM { get; set; }
+        public bool MatchIDsWhenSynchingLineItems { get; set; }
+        public bool MeasurementTypeMovedUp { get; set; }
+        public bool PKSetsDealerHandlingCharge { get; set; }
+        public bool PKSetsDealerMiscCharge { get; set; }
+        public bool PKSetsDealerShippingCharge { get; set; }
+        public bool PKSetsSpecialOrderPrice { get; set; }
+        public bool PredictConflictNotificationMessages { get; set; }
+        public bool PreserveMinorLineNumbers { get; set; }
+        public bool RecalculateDiscounts { get; set; }
+        public bool RunStainedGlassOnly { get; set; }
+        public bool SaveStockUnitHashCode { get; set; }
+        public bool ShowConflictNotificationMessages { get; set; }
+        public bool ShowCustomerPriceDifferenceOnAnswers { get; set; }
+        public bool ShowCustomerPricing { get; set; }
+        public bool ShowLockedProductSelections { get; set; }
+        public bool ShowPromotionalCustomerPricing { get; set; }
+        public bool ShowSpecialOrderUnit { get; set; }
+        public bool ShowVisualizationDrawings { get; set; }
+        public bool ShowWindowGroupDimensions { get; set; }
+        public bool SkipDescriptionsForBackgroundPricing { get; set; }
+        public bool SkipExtraDataXMLForBackgroundPricing { get; set; }
+        public bool SkipExtraFieldsOnParentLine { get; set; }
+        public bool SkipFinalizationPKScriptsAfterGenerateBOM { get; set; }
+        public bool SkipLimitationsForBackgroundPricing { get; set; }
+        public bool SkipSaveDrawingsForBackgroundPricing { get; set; }
+        public bool SkipUnitConfigForBackgroundPricing { get; set; }
+        public bool SpecialOrderStatusIDSetByPK { get; set; }
+        public bool TimeBusinessLogicOnlyForPerformanceData { get; set; }
+        public bool TipToTip { get; set; }
+        public bool TrackProductSelectionChangesForDec { get; set; }
+        public bool UnlockSpecialOrderQuestionOnApprovedLine { get; set; }
+        public bool UseAnswerStringForTouchQuoteDisplay { get; set; }
+        public bool UseMultiLevelBom { get; set; }
+        public bool UsePKGeneratedLineID { get; set; }
+        public bool UseRetailProductCategory { get; set; }
+        public bool UtilizeMD5DrawingHashCodes { get; set; }
+        public bool QtyVisible { get; set; } = true;
+        public string ApplicationName { get; set; } = string.Empty;
+        public string ApplyDefaultsQuestionName { get; set; } = string.Empty;
+        public string CalculateCostAssembly { get; set; } = string.Empty;
+        public string CalculateCostClass { get; set; } = string.Empty;
+        public string CenterpointConnectionString { get; set; } = string.Empty;
+        public string CommentRoomFieldTitle { get; set; } = string.Empty;
+        public string DefaultDrawingName { get; set; } = string.Empty;
+        public string InfoLinkDefaultToolTipMessage { get; set; } = string.Empty;
+        public string ProductSearchOrSelectionQuestionName { get; set; } = string.Empty;
+        public string ProductSelectionBrandQuestionName { get; set; } = string.Empty;
+        public string ProductSelectionHeaderName { get; set; } = string.Empty;
+        public string RetailProductCategoryQuestionName { get; set; } = string.Empty;
+        public string SelectByBrandAnswerImageFile { get; set; } = string.Empty;
+        public string SelectByBrandAnswerName { get; set; } = string.Empty;
+        public string SizingGrowAsNeededAnswerName { get; set; } = string.Empty;
+        public string SizingKeepSizeAnswerName { get; set; } = string.Empty;
+        public string SizingQuestionName { get; set; } = string.Empty;
+        public string VisualizationText { get; set; } = string.Empty;
+        public string MullTypeQuestionName { get; set; } = "Mull Type";
+        public string MullGroupDisplayText { get; set; } = "Mull Group";
+        public int DefaultDrawingDisplayOrder { get; set; }
+        /// <summary>Groups with more windowsets than this are taken as mullable without the full check.</summary>
+        public int MaxWindowsetsForMullCheck { get; set; } = 10;
+        /// <summary>The most windowsets a group may have stacked; 0 for no limit.</summary>
+        public int NumberHighLimit { get; set; }
+        public double CustomerPricingMinValue { get; set; } = double.MinValue;
+        public double CustomerPricingMaxValue { get; set; } = double.MaxValue;
+        public NoUnAnsweredIndications NoUnAnsweredIndication { get; set; }
+        public ConfiguratorTitleDisplayOptions ConfiguratorTitleDisplayOptions { get; set; }
+        /// <summary>The names the tip-to-tip measurement types are shown by.</summary>
+        public TipToTipTypesWrapperList TipToTipTypesWrapper { get; set; } = new TipToTipTypesWrapperList();
     }
 }

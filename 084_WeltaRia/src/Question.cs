@@ -31,7 +31,12 @@ namespace WeltaRia
         Comment,
         Quantity,
         FreeTextQuestionAsColumn,
-        FreeNumericQuestionAsColumn
+        FreeNumericQuestionAsColumn,
+        // Members the business logic names (appended).
+        Dropdown = 6,
+        FreeEntryNumeric = 7,
+        List = 8,
+        OpenText = 9
     }
 
     /// <summary>
@@ -70,8 +75,9 @@ namespace WeltaRia
         /// </summary>
         ReverseMapped = 1 << 3,
 
-        ProductSearch = 1 << 4
-
+        ProductSearch = 1 << 4,
+        // Members the business logic names (appended).
+        SearchResultOutput = 32
     }
 
     /// <summary>

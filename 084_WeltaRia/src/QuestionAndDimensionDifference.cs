@@ -132,6 +132,10 @@ namespace WeltaRia
         GlobalSeriesChange,
         ChangeWindowset,
         WindowGroupTransformation,
-        CopyAndMull
+        CopyAndMull,
+        // Members the business logic names (appended).
+        CBWA = 4,
+        ChangingUnit = 5,
+        ProductNomenclatureChange = 6
     }
 }

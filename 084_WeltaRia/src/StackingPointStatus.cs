@@ -9,6 +9,8 @@ namespace WeltaRia
         Selected,
         NotSelected,
         Selectable = NotSelected,
-        Disabled = Filtered
+        Disabled = Filtered,
+        // 165's name for a point that can be selected.
+        Normal = NotSelected
     }
 }

@@ -8,5 +8,5 @@ global using PKConformanceRules = global::ZALDETIA.CommonLibrary.PKConformanceRu
 global using ParadigmPlus = global::WeltaRia;
 // ConfiguratorStruct: CommonLibrary's (WeltaRia.WebCommon has a struct of that name too).
 global using ConfiguratorStruct = global::ZALDETIA.CommonLibrary.ConfiguratorStruct;
-global using PKConversionErrorLevels = global::ZALDETIA.CommonLibrary.PKConversionErrorLevels;
+global using PKConversionErrorLevels = global::WeltaRia.PKConversionErrorLevels;
 global using IncrementalPKTypes = global::ZALDETIA.AutoloaderLib.Shared.IncrementalPKTypes;

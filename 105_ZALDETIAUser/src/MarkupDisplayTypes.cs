@@ -10,6 +10,8 @@ namespace ZALDETIA.User
         Multiplier,
         Percent,
         PercentOfList,
-        Standard
+        Standard,
+        // Named by 029's pricing profile grid.
+        DEFAULT
     }
 }

@@ -627,6 +627,24 @@ namespace ZALDETIA.LocalDataAccess
             return this.GetVersionInfo(VersionID, ConfiguratorClasses.Main);
         }
 
+        /// <summary>
+        /// The PK type of a version (Versions.PKType); UnSupported when the version is not here or has none, as on the server.
+        /// </summary>
+        public PKTypes GetPKType(Guid VersionID)
+        {
+            lock (this.m_oLockObject)
+            {
+                using (DbConnection oDBConn = this.GetDBConnection())
+                {
+                    DbCommand oCmd = DBFactory.GetCommand(this.m_eCenterpointDBType, "SELECT PKType FROM Versions WHERE VersionID = @VersionID", oDBConn);
+                    oCmd.CommandType = CommandType.Text;
+                    oCmd.Parameters.Add(DBFactory.GetParameter(this.m_eCenterpointDBType, "@VersionID", VersionID));
+                    object pkType = oCmd.ExecuteScalar();
+                    return (pkType == null || pkType == DBNull.Value) ? PKTypes.UnSupported : (PKTypes)Convert.ToInt32(pkType);
+                }
+            }
+        }
+
         public ConfiguratorStruct GetPKManagementInfo(Guid VersionID)
         {
             lock (this.m_oLockObject)

@@ -4,6 +4,10 @@ namespace ZALDETIA.CommonLibrary
     public enum AssessmentTQSpecialColumnType
     {
         Dimensions = 0,
-        None
+        None,
+        // Members the business logic names (appended).
+        Dimension = Dimensions,
+        Normal = 2,
+        REGULAR = 3
     }
 }

@@ -3,6 +3,8 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum CenterpointViewTypes
     {
-        ProjectGrid = 0
+        ProjectGrid = 0,
+        Estimate = 1,
+        Projects = ProjectGrid
     }
 }

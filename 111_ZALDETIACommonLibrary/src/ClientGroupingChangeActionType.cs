@@ -31,5 +31,13 @@ namespace ZALDETIA.CommonLibrary
         ExcludedFromExport = ChangedExcludeFromVendor,
         ChildGroupsAdded = AddedHierarchyNode,
         ChildGroupsDeleted = DeletedHierarchyNode,
+        // Names 214's client grouping editor uses.
+        NameChanged = RenamedGroup,
+        VersionChanged = ChangedGroupVersion,
+        ExcluedFromVendorExport = ChangedExcludeFromVendor,
+        AddClientGroupHierarchy = AddedHierarchyNode,
+        RemoveClientGroupHierarchy = DeletedHierarchyNode,
+        AddStoreGroup = AddedStore,
+        RemoveStoreGroup = DeletedStore,
     }
 }

@@ -3,6 +3,8 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum CreditCardTypes
     {
-        None = 0
+        None = 0,
+        // Members the business logic names (appended).
+        AmericanExpress = 1
     }
 }

@@ -5,6 +5,7 @@ namespace ZALDETIA.CommonLibrary
     {
         NotSpecified = 0,
         Builder = 1,
-        PropertyOwner = 2
+        PropertyOwner = 2,
+        None = NotSpecified
     }
 }

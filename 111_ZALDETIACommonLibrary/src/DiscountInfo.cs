@@ -20,6 +20,16 @@ namespace ZALDETIA.CommonLibrary
             ClientShipping = ClientShip
         }
 
+        public DiscountInfo()
+        {
+        }
+
+        /// <summary>The name/value pair's discount, from the given source.</summary>
+        public DiscountInfo(NameValue.clsNamefValue discount, DiscountSourceEnum source) : base(discount.Name, discount.Value, discount.ID)
+        {
+            Source = source;
+        }
+
         public DiscountSourceEnum Source { get; set; }
         public string Token { get; set; }
         /// <summary>The promotion the discount came with (Source Promotion).</summary>

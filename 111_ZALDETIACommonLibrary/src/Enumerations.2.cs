@@ -27,7 +27,17 @@ namespace ZALDETIA.CommonLibrary
         Insulation = 10,
         GarageDoors = 11,
         Bathroom = 12,
-        MiscItems = 101
+        MiscItems = 101,
+        // Members the business logic names (appended).
+        CSTypeI = 102,
+        Cs_Chairs = 103,
+        Cs_Low_Tdt = 104,
+        Cs_Other_Tdt = 105,
+        Cs_Tables = 106,
+        SeatingComponents = 107,
+        Storage = 108,
+        Tables = 109,
+        Upholstery = 110
     }
 
     [Flags()]

@@ -151,7 +151,9 @@ namespace ZALDETIA.CommonLibrary
     {
         None = 0,
         Certify = 1,
-        Order = 2
+        Order = 2,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        OrderOutside = 0x4, Proceed = 0x8, ProceedAny = 0x10
     }
 
     public enum SpecialOrderBOMResetType
@@ -184,6 +186,10 @@ namespace ZALDETIA.CommonLibrary
         Hold,
         Prospect,
         InActive = Inactive,
+        statusEnabled = 5,
+        statusDisabled = 6,
+        statusGray = 7,
+        Delete = Deleted
     }
 
     /// <summary>
@@ -207,7 +213,24 @@ namespace ZALDETIA.CommonLibrary
         Queued = 11,
         FailedBacked = 12,
         Locked = 13,
-        Successful = 14
+        Successful = 14,
+        // Members the business logic names (appended).
+        AlwaysStop = 15,
+        ConfiguratorFlagged = 16,
+        Continue = 17,
+        EscapeStop = 18,
+        Information = 19,
+        LayoutQuestion = 20,
+        NotRequired = 21,
+        Off = 22,
+        Soft = 23,
+        TAG_StopType_Hard = 24,
+        TAG_StopType_None = 25,
+        TAG_StopType_Soft = 26,
+        Unset = 27,
+        Windows = 28,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        ProceedIfNotOrdered = 29, ServiceSubmission
     }
 
     public enum TransactionStatuses
@@ -224,6 +247,9 @@ namespace ZALDETIA.CommonLibrary
         VoidTransactionDenied,
         Voided,
         Refunded,
+        Complete = Processed,
+        Hold = 10,
+        Normal = 11
     }
 
     /// <summary>
@@ -245,6 +271,8 @@ namespace ZALDETIA.CommonLibrary
         Ottimate = 11,
         Assessment = 12,
         Service = 13,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        Desktop_Suite = 14, Desktop_Suite_Simplified, Desktop_Suite_Touchscreen
     }
 
     /// <summary>
@@ -270,6 +298,11 @@ namespace ZALDETIA.CommonLibrary
         CustomProcess = 15,
         CustomProcessTask = 16,
         Appointment = ScheduleAppointment,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        Custom = 17, GenerateFinalDrawings, Order, StartFabrication,
+        QuoteStatus = SetQuoteStatus,
+        CustomProccess = CustomProcess,
+        Email = 21, SQL = 22, Tasklist = 23, CreateStartEngineeringFolder = 24, Main = 25, CustomProcessStart = 26
     }
 
     /// <summary>
@@ -301,7 +334,12 @@ namespace ZALDETIA.CommonLibrary
         FENMERO = 10,
         QSR = 11,
         ManualItem = 12,
-        Desktop = 13
+        Desktop = 13,
+        Local = 14,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        Client = 15,
+        // Named by 078 (CenterpointQuoteControls).
+        QuoteTool = 16
     }
 
     public enum UserInfoTabEnum
@@ -316,7 +354,8 @@ namespace ZALDETIA.CommonLibrary
     {
         Dealer,
         Manufacturer,
-        TwoStepper
+        TwoStepper,
+        Both = 3
     }
 
     public enum VersionType
@@ -326,7 +365,10 @@ namespace ZALDETIA.CommonLibrary
         PK,
         VersionID = 3,
         PKConfigurator = PK,
-        BrandCatalog = Catalog, CentralizedProductFiltering = CentralizedProductFilterVersion, Product = PK
+        BrandCatalog = Catalog, CentralizedProductFiltering = CentralizedProductFilterVersion, Product = PK,
+        // Names the administrative screens (214) use.
+        CatalogVersion = Catalog, CATALOG = Catalog, PKMedia = Catalog, Brand = Catalog,
+        ProductFilterVersion = CentralizedProductFilterVersion, ProductFilter = CentralizedProductFilterVersion, PRODUCT_FILTER = CentralizedProductFilterVersion
     }
 
     /// <summary>
@@ -351,6 +393,12 @@ namespace ZALDETIA.CommonLibrary
         LineDefaults = 2,
         DefaultsSuggested = LineDefaults,
         ChangesForGlobalOffered = GlobalChange,
+        // Members the business logic names (appended).
+        ApplyToFuture = LineDefaults,
+        ApplyLineDefaults = 4,
+        PrimarySession = 8,
+        SecondarySession = 16,
+        SubsessionMulling = 32
     }
 
     public enum WPFTextAlignment
@@ -404,7 +452,8 @@ namespace ZALDETIA.CommonLibrary
         /// <summary>
         /// Numbered by position, so AfterEngineering is 4.
         /// </summary>
-        AfterEngineering // Used only by "Engineering" Task Types.
+        AfterEngineering, // Used only by "Engineering" Task Types.
+        Approval = 5, PDFOutput = 6, AnyTime = 7
     }
 
     public enum TrainingStatus
@@ -416,6 +465,9 @@ namespace ZALDETIA.CommonLibrary
         Deleted = 3,
         System = 4,
         NotSet = None,
+        // A training area picked for a module, or not (214's EditTrainingModule).
+        Selected = 5,
+        Unselected = 6,
     }
 
     public static class TrainingCodes
@@ -430,6 +482,7 @@ namespace ZALDETIA.CommonLibrary
         TranslationsNotImplemented,
         CultureNotImplemented,
         NoAction = 3,
+        UNKNOWN,
     }
 
     public enum TranslationTables
@@ -437,13 +490,16 @@ namespace ZALDETIA.CommonLibrary
         CustomerPriceItems,
         ImportDefinition,
         Correct = 2,
+        LocalizationRequestTypes = 3,
     }
 
     public enum TaxExemptChanges
     {
         NoChange,
         Yes,
-        No
+        No,
+        // Named by 078 (CenterpointQuoteControls).
+        True = Yes, False = No
     }
 
     public enum TaxCalculationTypes
@@ -455,7 +511,10 @@ namespace ZALDETIA.CommonLibrary
         NoCharge = No,
         TaxCharge = Yes,
         NoCharge1TaxCharge = Tax1Only,
-        NoCharge2TaxCharge = Tax2Only
+        NoCharge2TaxCharge = Tax2Only,
+        Taxable = Yes,
+        // Named by 078 (CenterpointQuoteControls).
+        eTaxInTax1 = 4, eTaxInTax2, eTaxInTax3, Manual
     }
 
     public enum TaxFieldTypes
@@ -510,7 +569,12 @@ namespace ZALDETIA.CommonLibrary
         Service = TouchTimeServices,
         Component = TouchTimeComponents,
         Problem = TouchTimeProblems,
-        List = TouchTimeComponents, Labor = TouchTimeServices
+        List = TouchTimeComponents, Labor = TouchTimeServices,
+        // Members the business logic names (appended).
+        Components = 10,
+        Problems = 11,
+        Services = 12,
+        Touch = 13
     }
 
     /// <summary>
@@ -525,6 +589,7 @@ namespace ZALDETIA.CommonLibrary
         Builder,
         HomeOwner, 
         NotApplicable = NotSpecified,
+        Direct = HomeOwner + 1,
     }
 
 }

@@ -4,6 +4,9 @@ namespace ZALDETIA.CommonLibrary
     public enum ErrorTypes
     {
         Error = 0,
-        ClientErrors = 1
+        ClientErrors = 1,
+        Validation = 2,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        HardStop = 3, LeadTimeSkipLines, Warning
     }
 }

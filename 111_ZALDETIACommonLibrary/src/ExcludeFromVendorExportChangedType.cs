@@ -9,5 +9,7 @@ namespace ZALDETIA.CommonLibrary
         None = NoChange,
         From_False_To_True = FalseToTrue,
         From_True_To_False = TrueToFalse,
+        Enabled = FalseToTrue,
+        Disabled = TrueToFalse,
     }
 }

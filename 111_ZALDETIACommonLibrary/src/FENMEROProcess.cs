@@ -283,7 +283,9 @@ namespace ZALDETIA.CommonLibrary
             PKEditor,
             BomGenerator,
             PKTestHarness,
-            CreateLocalDatabase
+            CreateLocalDatabase,
+            // The vendor system: the quoting client started in vendor mode.
+            CHIP = Centerpoint
         }
 
         #endregion Launch
@@ -311,7 +313,9 @@ namespace ZALDETIA.CommonLibrary
         public enum FENMEROLaunchProcessResults
         {
             Success,
-            FileNotFound
+            FileNotFound,
+            ProcessLaunched = Success,
+            LaunchProcessFailedAccessDenied = 2
         }
     }
 

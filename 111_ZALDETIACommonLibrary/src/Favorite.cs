@@ -54,6 +54,33 @@ namespace ZALDETIA.CommonLibrary
             WeltaRia.WebCommon.XmlPropertySerialization.LoadInto(xml, this);
         }
 
+        /// <summary>The same favorite in its own objects (its line item too): editing it leaves this one as it is.</summary>
+        public Favorite Clone()
+        {
+            Favorite favorite = new Favorite();
+            favorite.LoadSerialization(GetSerialization());
+            return favorite;
+        }
+
+        /// <summary>A new favorite with this one's content: saved, it is stored as a favorite of its own (no FavoriteID yet).</summary>
+        public Favorite Copy()
+        {
+            Favorite favorite = Clone();
+            favorite.FavoriteID = 0;
+            return favorite;
+        }
+
+        /// <summary>After its line item was configured again: the drawing hash the favorite keeps follows the line item, dated now.</summary>
+        public void UpdateFavorite()
+        {
+            if (LineItemMaster != null)
+            {
+                UnitDrawingHashCode = LineItemMaster.UnitDrawingHashCode;
+                UnitDrawingHashCheckDigit = LineItemMaster.UnitDrawingHashCheckDigit;
+            }
+            LastUpdatedDate = DateTime.Now;
+        }
+
         /// <summary>The favorite's tags as stored (Favorites.Tags); null when it has none.</summary>
         public string Tags { get; set; }
     }

@@ -3,5 +3,6 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum FaxDataParentIDTypes
     {
+		NoneSelected = 0
     }
 }

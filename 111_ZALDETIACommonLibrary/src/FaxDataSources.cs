@@ -4,5 +4,6 @@ namespace ZALDETIA.CommonLibrary
     public enum FaxDataSources
     {
         Outbound = 0,
+        Quotation = 1
     }
 }

@@ -8,5 +8,12 @@ namespace ZALDETIA.CommonLibrary
         ClientShipAddress = ClientShippingAddress,
         ClientShipToContact = 2,
         ClientShipTo = ClientShippingAddress,
+        ClientMain = Client,
+        CurrentUser = 3,
+        Preference = 4,
+        // Members the business logic names (appended).
+        ShipToLocation = 5,
+        ShippingBranch = 6,
+        User = 7
     }
 }

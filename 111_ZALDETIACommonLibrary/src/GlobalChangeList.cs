@@ -27,7 +27,7 @@ namespace ZALDETIA.CommonLibrary
         /// Load global change list from given array
         /// </summary>
         /// <param name="items">global change array</param>
-        public GlobalChangeList(GlobalChange[] items)
+        public GlobalChangeList(params GlobalChange[] items)
         {
             // A null array gives an empty list instead of throwing.
             if (items != null)

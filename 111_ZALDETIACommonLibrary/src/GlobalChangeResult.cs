@@ -27,6 +27,18 @@ namespace ZALDETIA.CommonLibrary
         UnSuccessful,
         CanceledFromOverride,
         IndividualLineSeriesChangesCanceled,
-        Successful = Success
+        Successful = Success,
+        // Members the business logic names (appended).
+        GrilleAppQuestionDoesNotExistOnWindow = 24,
+        GrillePatternQuestionDoesNotExistOnWindow = 25,
+        NotApplied = 26,
+        QuestionLeftNotAnswered = 27,
+        QuestionLocked = 28,
+        SuccessButChangedAnswerToStayInLimits = 29,
+        SuccessButChangedToExistingValueToStayInLimits = 30,
+        SuccessfulChangeToQuestionObject = 31,
+        UnableToApplyBecausePreviousQuestionIsNone = 32,
+        UnableToFindRequestedValue = 33,
+        UnableToTranslationResult = 34
     }
 }

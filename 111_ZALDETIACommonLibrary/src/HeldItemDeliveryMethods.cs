@@ -4,6 +4,8 @@ namespace ZALDETIA.CommonLibrary
     public enum HeldItemDeliveryMethods
     {
         None = 0,
-        HandDeliver = 1
+        HandDeliver = 1,
+        QuotePrint = 2,
+        Sketch = 3
     }
 }

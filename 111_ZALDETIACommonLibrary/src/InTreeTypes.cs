@@ -8,6 +8,8 @@ namespace ZALDETIA.CommonLibrary
         Question,
         SeriesFamily,
         ProductCategory = RetailProductCategory,
-        Tree = 4
+        Tree = 4,
+        // Members the business logic names (appended).
+        ProductTree = 5
     }
 }

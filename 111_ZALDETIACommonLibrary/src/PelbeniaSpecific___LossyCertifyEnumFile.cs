@@ -24,7 +24,14 @@ namespace ZALDETIA.CommonLibrary
 		/// <summary>
 		/// UI: UOM Square Percent
 		/// </summary>
-		UOMSquarePercentRange
+		UOMSquarePercentRange,
+	    // Members the business logic names (appended).
+	    Area = 8,
+	    L3x3xT = 9,
+	    Linear = 10,
+	    PercentArea = 11,
+	    PercentLinear = 12,
+	    TieredLinear = 13
 	}
 
 	public enum InstallationLineType
@@ -56,7 +63,14 @@ namespace ZALDETIA.CommonLibrary
 		/// <summary>
 		/// UI: UOM Square Percent
 		/// </summary>
-		UOMSquarePercentRange
+		UOMSquarePercentRange,
+	    // Members the business logic names (appended).
+	    Area = 8,
+	    L3x3xT = 9,
+	    Linear = 10,
+	    PercentArea = 11,
+	    PercentLinear = 12,
+	    TieredLinear = 13
 	}
 
 	public enum InstallationQuantityTypes
@@ -230,7 +244,8 @@ namespace ZALDETIA.CommonLibrary
 	{
 		None,
 		Wrap,
-		OCIP
+		OCIP,
+		Freight = 3
 	}
 
 	public enum ItemStatusTypes
@@ -267,6 +282,14 @@ namespace ZALDETIA.CommonLibrary
 		C = 4,
 		CenterPoint = 5,
 		TouchTime = 6,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		Production = 7, Service,
+	    // Members the business logic names (appended).
+	    CenterTrack = 9,
+	    DriverOperations = 10,
+	    Install = 11,
+	    Installation_Charge = 12,
+	    TouchTimes = 13
 	}
 
 	public enum LimitedActionsStatusLevel
@@ -299,7 +322,13 @@ namespace ZALDETIA.CommonLibrary
 		EditCustomerCustomPricing,
 		QuoteHeaderFieldChange,
 		GlobalPricingChange,
-		InsertLine
+		InsertLine,
+		NoRequest = None,
+		AddLine = NewLine,
+		CopyAndEditLine = 11,
+		GlobalPriceChange = GlobalPricingChange,
+		PricingPreferenceChange = ChangePricingPreferences,
+		QuoteHeaderFieldChanged = QuoteHeaderFieldChange
 	}
 
 	public enum LineItemControlDictionaryTypes
@@ -313,7 +342,10 @@ namespace ZALDETIA.CommonLibrary
 		Full,
 		Lite,
 		MultiLine,
-		SkuMasterView = 3
+		SkuMasterView = 3,
+	    // Members the business logic names (appended).
+	    CommonView = 4,
+	    FullView = 5
 	}
 
 	public enum LineItemDisplayColumns
@@ -377,7 +409,9 @@ namespace ZALDETIA.CommonLibrary
 	{
 		NotLocked,
 		Return,
-		ReceivedForReturn
+		ReceivedForReturn,
+	    // Members the business logic names (appended).
+	    ieLockedAfterReceive = 3
 	}
 
 	public enum LineItemMasterHashCodeTypes
@@ -540,7 +574,13 @@ namespace ZALDETIA.CommonLibrary
 		Domestic = Imperial,
 		Measurement_Up = 4,
 		Measurement_Down = 5,
-		Measurement_Nearest = 6
+		Measurement_Nearest = 6,
+	    // Members the business logic names (appended).
+	    Unknown = 107,
+	    // Members the business logic names (appended).
+	    DecimalFeet = 108,
+	    DecimalInches = 109,
+	    FractionalInches = 110
 	}
 
 	public enum MeasurementTypesFractionTolerance
@@ -582,7 +622,9 @@ namespace ZALDETIA.CommonLibrary
 		Cancel,
 		UpdatePK,
 		Normal,
-		WhenExternalUser
+		WhenExternalUser,
+		Download = DownloadPK,
+		Open = OpenQuote
 	}
 
 	public enum MultilevelBomLevelTypes
@@ -965,7 +1007,9 @@ namespace ZALDETIA.CommonLibrary
 		MoveEnd,
 		TaskOverdue,
 		TaskDoneEarlier,
-		TaskBecomesUnreachable
+		TaskBecomesUnreachable,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		BufferDaysChange = 6, Completed
 	}
 
 	/// <summary>
@@ -1322,6 +1366,8 @@ namespace ZALDETIA.CommonLibrary
 		Manufacturer = 5,
 		UnSupported = 6,
 		InternalTest = InternalTesting,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		TestPK = 7
 	}
 
 	/// <summary>
@@ -1360,7 +1406,8 @@ namespace ZALDETIA.CommonLibrary
 		Check,
 		RefundAsCheck,
 		RefundAsCreditCard,
-		RefundAsFullCreditOnAccount
+		RefundAsFullCreditOnAccount,
+		CreditCard = Credit
 	}
 
 	public enum PerformUpdatePKSkipReason
@@ -1381,7 +1428,9 @@ namespace ZALDETIA.CommonLibrary
 		NoUpatesNeeded,
 		SpecialUnitSubmitted = 8,
 		VendorLine = DealerVendorLine,
-		UpToDateLine = NoUpatesNeeded
+		UpToDateLine = NoUpatesNeeded,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		CustomSkipUpdateMessageGiven = 9
 	}
 
 	public enum PostalCodeSearchField
@@ -1398,7 +1447,10 @@ namespace ZALDETIA.CommonLibrary
 		Client,
 		Contact,
 		PricingProfile,
-		Normal
+		Normal,
+		Global,
+		Custom,
+		Territory
 	}
 
 	public enum PriceModOverrideType
@@ -1408,7 +1460,9 @@ namespace ZALDETIA.CommonLibrary
 		GlobalChange,
 		PKType1,
 		ReasonCode,
-		DealerMarkup
+		DealerMarkup,
+		// Named by 078 (CenterpointQuoteControls).
+		DealerPriceOverride = 6
 	}
 
 	public enum PricingDisplayLocations
@@ -1509,14 +1563,22 @@ namespace ZALDETIA.CommonLibrary
 	{
 		None,
 		Order,
-		NotQueuedForAnything = None
+		NotQueuedForAnything = None,
+		Nothing = None,
+		NoAction = None,
+		OrderQuote = Order,
+		ConvertToOrder = 2
 	}
 
 	public enum QueueSaveType
 	{
 		Server,
 		Local,
-		Prompt
+		Prompt,
+	    // Members the business logic names (appended).
+	    MirrorSaveInBackground = 3,
+	    Off = 4,
+	    SaveInBackground = 5
 	}
 
 	/// <summary>
@@ -1525,7 +1587,8 @@ namespace ZALDETIA.CommonLibrary
 	public enum QueueSaveTypeContext
 	{
 		Save,
-		Order
+		Order,
+		ProcessOrder = Order
 	}
 
 	/// <summary>
@@ -1563,7 +1626,10 @@ namespace ZALDETIA.CommonLibrary
 		/// Quote has no preset limitation; Qualified as Default
 		/// </summary>
 		Any,
-		InternalOnly
+		InternalOnly,
+	    // Members the business logic names (appended).
+	    General = 2,
+	    Internal = 3
 	}
 
 	public enum QuoteAttachmentSource
@@ -1576,7 +1642,10 @@ namespace ZALDETIA.CommonLibrary
 		/// </summary>
 		TouchQuoteForWindows,
 		WebCenterpoint,
-		View
+		View,
+	    // Members the business logic names (appended).
+	    SharePoint = 5,
+	    UI = 6
 	}
 
 	public enum QuoteAttachmentType
@@ -1585,7 +1654,9 @@ namespace ZALDETIA.CommonLibrary
 		Photo,
 		Report,
 		Drawing,
-		ViewSourcePhoto
+		ViewSourcePhoto,
+	    // Members the business logic names (appended).
+	    None = 5
 	}
 
 	public enum QuoteConstructionSubType
@@ -1631,20 +1702,28 @@ namespace ZALDETIA.CommonLibrary
 	public enum QuoteDiscountValueType
 	{
 		Percentage,
-		FixedAmount
+		FixedAmount,
+		Percent = Percentage,
+		Amount = FixedAmount,
+		Dollar = FixedAmount
 	}
 
 	public enum QuoteHeaderFieldTypes
 	{
 		Other,
-		ClientTaxCode
+		ClientTaxCode,
+		Instructions = 2
 	}
 
 	public enum QuoteNoteControlLocation
 	{
 		None,
 		NotesTab,
-		OrderVerificationTab
+		OrderVerificationTab,
+		QuoteStatus = 3,
+		Notes = 4,
+		QuoteNotes = 5,
+		Body = 6
 	}
 
 	public enum QuotePrintHeaderAction
@@ -1670,7 +1749,9 @@ namespace ZALDETIA.CommonLibrary
 		Billing,
 		JobInformation,
 		ShippingTab = Shipping,
-		BillingTab = Billing
+		BillingTab = Billing,
+	    // Members the business logic names (appended).
+	    GeneralFields1 = 4
 	}
 
 	public enum QuoteSpecialOrderApprovalChanges
@@ -1701,7 +1782,10 @@ namespace ZALDETIA.CommonLibrary
 		ProjectData,
 		CustomOrderVerification,
 		LineItemAdditionalInformation,
-		Quote
+		Quote,
+	    // Members the business logic names (appended).
+	    LineItem = 20,
+	    Required = 21
 	}
 
 	public enum QuoteTaskPriorities
@@ -1715,7 +1799,9 @@ namespace ZALDETIA.CommonLibrary
 		/// </summary>
 		None,
 		Finished,
-		NoLongerValid
+		NoLongerValid,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		Critical = 6
 	}
 
 	public enum QuoteTaskSortOptions
@@ -1726,7 +1812,9 @@ namespace ZALDETIA.CommonLibrary
 		QuoteNumber,
 		ClientName,
 		QuoteName,
-		ProjectName
+		ProjectName,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		Step = 7
 	}
 
 	public enum QuoteTaskStatuses
@@ -1743,6 +1831,12 @@ namespace ZALDETIA.CommonLibrary
 		DueToday = 9,
 		CompletedLate = 10,
 		Completed = Complete,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		Delayed = 11, NextInLine,
+		// The quote statuses a task's e-mail can be sent on.
+		Added = 13, Checked = 14, Unchecked = 15, Created = 16, Deleted = 17,
+		// Named by 078 (CenterpointQuoteControls).
+		AssignedForEng = 18, BeingRevised
 	}
 
 	public enum QuoteWFInfoSortOptions
@@ -1864,7 +1958,9 @@ namespace ZALDETIA.CommonLibrary
 		/// <summary>
 		/// Current Iteration: Database Preference
 		/// </summary>
-		IncludeDrawingPrimes
+		IncludeDrawingPrimes,
+		DateSelection = 17,
+		General = 18
 	}
 
 	[Flags()]
@@ -1886,7 +1982,11 @@ namespace ZALDETIA.CommonLibrary
 	{
 		SingleQuote,
 		MultiQuote,
-		UD
+		UD,
+		OneQuote = SingleQuote,
+		MultipleQuotes = MultiQuote,
+		CURRENT_QUOTE = 3,
+		ALL_QUOTES = 4
 	}
 
 	public enum RequiredDataFieldName

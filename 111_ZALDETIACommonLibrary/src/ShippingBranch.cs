@@ -50,6 +50,8 @@ namespace ZALDETIA.CommonLibrary
         public string Fax { get; set; }
         public string Phone { get; set; }
         public bool IsActive { get; set; }
+        /// <summary>The branch a new ship address starts with.</summary>
+        public bool Default { get; set; }
         public Guid ParentBranchID { get; set; }
         /// <summary>The names of the product groups that ship from the branch (ProductGroupsToShippingBranches).</summary>
         public List<string> ProductGroups { get; set; } = new List<string>();

@@ -44,6 +44,25 @@ namespace ZALDETIA.CommonLibrary
         ContextMenu,
         ScrollViewer,
         WrapPanel,
-        RadioButton
+        RadioButton,
+        // Members the callers name (appended).
+        ContainerGrid,
+        Dialog,
+        LineNumber,
+        Link,
+        ListItem,
+        MullingOptionsRadioButtons,
+        PlainImage,
+        Status,
+        TextLabel,
+        UpdatePK,
+        WindowSetEditor,
+        // Members the business logic names (appended).
+        ButtonStyle = 46,
+        Data = 47,
+        GridStyle = 48,
+        TextBlockStyle = 49,
+        TextBoxStyle = 50,
+        UserControlStyle = 51
     }
 }

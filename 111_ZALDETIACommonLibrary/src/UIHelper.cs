@@ -41,6 +41,33 @@ namespace ZALDETIA.CommonLibrary
             }
         }
 
+        [DllImport("user32.dll", EntryPoint = "SetForegroundWindow")]
+        private static extern bool SetForegroundWindowNative(IntPtr hWnd);
+
+        /// <summary>Brings the window to the front; false where Windows' call is missing.</summary>
+        public static bool SetForegroundWindow(IntPtr hWnd)
+        {
+            try
+            {
+                return SetForegroundWindowNative(hWnd);
+            }
+            catch (Exception ex) when (ex is DllNotFoundException || ex is EntryPointNotFoundException)
+            {
+                return false;
+            }
+        }
+
+        /// <summary>
+        /// Makes the Windows Forms form the owner of the WPF window (it stays in front of the form and closes with it);
+        /// a null form leaves the window unowned.
+        /// </summary>
+        public static void SetWPFWindowWithWinFormsParentWindow(System.Windows.Window window, System.Windows.Forms.Form parentForm)
+        {
+            if (window == null || parentForm == null)
+                return;
+            new System.Windows.Interop.WindowInteropHelper(window).Owner = parentForm.Handle;
+        }
+
         /// <summary>Scales the columns' widths by the factor a form's scaling applies to its controls.</summary>
         public static void ScaleListViewColumns(System.Windows.Forms.ListView.ColumnHeaderCollection columns, System.Drawing.SizeF factor)
         {
@@ -53,6 +80,48 @@ namespace ZALDETIA.CommonLibrary
         {
             foreach (System.Windows.Forms.DataGridViewColumn column in grid.Columns)
                 column.Width = (int)Math.Round(column.Width * factor.Width);
+        }
+
+        /// <summary>A height laid out for 96 DPI, at the form's scaling factor.</summary>
+        public static int ScaleHeight(int height, System.Drawing.SizeF factor)
+        {
+            return (int)Math.Round(height * factor.Height);
+        }
+
+        /// <summary>A width laid out for 96 DPI, at the form's scaling factor.</summary>
+        public static int ScaleWidth(int width, System.Drawing.SizeF factor)
+        {
+            return (int)Math.Round(width * factor.Width);
+        }
+
+        public static System.Drawing.Size ScaleSize(System.Drawing.Size size, System.Drawing.SizeF factor)
+        {
+            return new System.Drawing.Size(ScaleWidth(size.Width, factor), ScaleHeight(size.Height, factor));
+        }
+
+        /// <summary>
+        /// What a form's own scaling leaves alone: the column widths of the list views and grids anywhere inside
+        /// the control.
+        /// </summary>
+        public static void ScaleRemainingControls(System.Windows.Forms.Control control, System.Drawing.SizeF factor)
+        {
+            foreach (System.Windows.Forms.Control child in control.Controls)
+            {
+                if (child is System.Windows.Forms.ListView)
+                    ScaleListViewColumns(((System.Windows.Forms.ListView)child).Columns, factor);
+                else if (child is System.Windows.Forms.DataGridView)
+                    ScaleDataGridView((System.Windows.Forms.DataGridView)child, factor);
+                ScaleRemainingControls(child, factor);
+            }
+        }
+
+        /// <summary>The working area (desktop less the task bar) of the screen that holds the window.</summary>
+        public static void GetFillDesktopFormCoordinates(IntPtr windowHandle, out int left, out int top, out System.Drawing.Size size)
+        {
+            System.Drawing.Rectangle area = System.Windows.Forms.Screen.FromHandle(windowHandle).WorkingArea;
+            left = area.Left;
+            top = area.Top;
+            size = area.Size;
         }
 
         /// <summary>The layouts the touch screens ask the on-screen keyboard for.</summary>
@@ -80,6 +149,55 @@ namespace ZALDETIA.CommonLibrary
             string path = System.IO.Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonProgramFiles), @"microsoft shared\ink\" + TouchKeyboardProgram + ".exe");
             if (System.IO.File.Exists(path))
                 System.Diagnostics.Process.Start(path);
+        }
+
+        /// <summary>
+        /// The style a screen's style sheet holds for the element: the key is the target's name followed by the style's
+        /// name (e.g. "ButtonNext"), else the name alone; null (the element's default style) where the sheet has neither.
+        /// </summary>
+        public static System.Windows.Style GetStyle(StyleTarget target, string name, System.Windows.ResourceDictionary styles)
+        {
+            if (styles == null || name == null)
+                return null;
+            return (styles[target.ToString() + name] ?? styles[name]) as System.Windows.Style;
+        }
+
+        /// <summary>
+        /// The style sheet of a screen that is not preloaded: "name.xaml" (a ResourceDictionary) from the debug folder,
+        /// else from the program's folder; an empty dictionary where neither has one, so the screens keep their default styles.
+        /// </summary>
+        public static System.Windows.ResourceDictionary LoadNonPreloadedStyles(string directory, string debugDirectory, string name)
+        {
+            foreach (string folder in new[] { debugDirectory, directory })
+            {
+                if (string.IsNullOrEmpty(folder))
+                    continue;
+                string path = System.IO.Path.Combine(folder, name + ".xaml");
+                if (System.IO.File.Exists(path))
+                {
+                    using (System.IO.FileStream stream = System.IO.File.OpenRead(path))
+                    {
+                        if (System.Windows.Markup.XamlReader.Load(stream) is System.Windows.ResourceDictionary dictionary)
+                            return dictionary;
+                    }
+                }
+            }
+            return new System.Windows.ResourceDictionary();
+        }
+
+        /// <summary>
+        /// A text block's tool tip shows only when its text is cut short (trimmed); otherwise the tool tip is not opened.
+        /// </summary>
+        public static void TextBlock_ToolTipOpening(System.Windows.Controls.TextBlock textBlock, System.Windows.Controls.ToolTipEventArgs e)
+        {
+            if (textBlock == null)
+                return;
+            System.Windows.Media.FormattedText text = new System.Windows.Media.FormattedText(textBlock.Text ?? string.Empty,
+                System.Globalization.CultureInfo.CurrentCulture, textBlock.FlowDirection,
+                new System.Windows.Media.Typeface(textBlock.FontFamily, textBlock.FontStyle, textBlock.FontWeight, textBlock.FontStretch),
+                textBlock.FontSize, System.Windows.Media.Brushes.Black);
+            if (text.Width <= textBlock.ActualWidth)
+                e.Handled = true;
         }
 
         /// <summary>Closes the touch keyboard that DisplayTouchKeyboard started.</summary>

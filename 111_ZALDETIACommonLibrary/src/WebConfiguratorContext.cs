@@ -17,5 +17,26 @@ namespace ZALDETIA.CommonLibrary
         ImportUnit = 9,
         Vendo = 10,       
         Unknown = None,
+        // Members the business logic names (appended).
+        Configurator = 11,
+        ConfiguratorCP = 12,
+        CpAdmin = 13,
+        CpQuote = 14,
+        CpQuoteRo = 15,
+        CustomConfigurator = 16,
+        DesktopConfigurator = 17,
+        DesktopRo = 18,
+        EXTConfigurator = 19,
+        OrderReview = 20,
+        Quote = 21,
+        QuoteEditor = 22,
+        Server = 23,
+        SpecialOrder = 24,
+        TouchQuote = 25,
+        TouchQuoteDev = 26,
+        api = 27,
+        config = 28,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        ServiceContext = 29
     }
 }

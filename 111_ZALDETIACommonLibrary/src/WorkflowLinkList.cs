@@ -17,5 +17,13 @@ namespace ZALDETIA.CommonLibrary
         {
             get { return typeof(WorkflowLink); }
         }
+
+        /// <summary>Removes the link from the parent task to the child task, if there is one.</summary>
+        public void Remove(int parentID, int childID)
+        {
+            WorkflowLink link = Find(l => l.ParentID == parentID && l.ChildID == childID);
+            if (link != null)
+                Remove(link);
+        }
     }
 }

@@ -15,7 +15,7 @@ using WeltaRia.Data;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.WebCommon;
 using ZALDETIA.QuoteDataControl;
-using ZALDETIACalendarControl;
+using DorroTo.ZALDETIACalendarControl;
 using ZALDETIA.IDataAccess;
 
 namespace WeltaRia

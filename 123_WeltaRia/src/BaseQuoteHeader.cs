@@ -13,6 +13,8 @@ using ZALDETIA.HelperClasses;
 using ZALDETIA.IASIQuoteHeader;
 using ZALDETIA.IDataAccess;
 using WeltaRia.ProgrammingPoints;
+using IASIQuoteHeader = ZALDETIA.IASIQuoteHeader;
+using QuoteDataControl = ZALDETIA.QuoteDataControl;
 
 namespace WeltaRia {
     public class BaseQuoteHeader : UserControl, IASIQuoteHeader.IASIQuoteHeader, IASIQuoteHeaderExtra {

@@ -77,7 +77,7 @@ namespace WeltaRia
         /// <summary>
         /// ToString returns Name so list and combo controls show the status name.
         /// </summary>
-        public class SiteMeasurementStatus
+        public partial class SiteMeasurementStatus
         {
             public override string ToString()
             {
@@ -142,7 +142,8 @@ namespace WeltaRia
             Client = 1,
             ClientShip,
             User,
-            CustomControl
+            CustomControl,
+            Address
         }
     }
 }

@@ -8,6 +8,7 @@ using DorroTo.ZALDETIACalendarControl;
 using ZALDETIA.BaseQuoteHeaderCustomControl;
 using WeltaRia.ProgrammingPoints;
 using System.Globalization;
+using ApplicationConfiguration = ZALDETIA.ApplicationConfiguration;
 
 namespace WeltaRia
 {

@@ -16,6 +16,7 @@ using ZALDETIA.HelperClasses;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.IASIQuoteHeader;
 using ZALDETIA.User;
+using ApplicationConfiguration = ZALDETIA.ApplicationConfiguration;
 
 namespace WeltaRia
 {

@@ -2,9 +2,7 @@ using System;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using AProgrammingPoints.BaseHeaderControlInterface.Core;
 using ZALDETIA.ApplicationConfiguration;
-using EventHelper = AProgrammingPoints.BaseHeaderControlInterface.Core.EventHelper; // We do this because we have InfoParadigmPlus somewhere else...
 
 namespace WeltaRia
 {

@@ -675,7 +675,6 @@ namespace WeltaRia
 
 				public partial class SiteMeasurementStatus
 				{
-					public string Name;
 					public int ID;
 				}
 			}

@@ -101,15 +101,6 @@ namespace WeltaRia
 
         #region CLASSES
 
-        public enum ClientTaxCodeSource
-        {
-            Enum_None,
-            Enum_FromBill,
-            Enum_FromShip,
-            Enum_FromCustom,
-            Enum_FromXml,
-        }
-
         [
             Serializable
         ]

@@ -17,6 +17,8 @@ using WeltaRia.ProgrammingPoints;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CallOldParadigm;
 using ZALDETIA.ApplicationConfiguration;
+using User = ZALDETIA.User;
+using ApplicationObject = ZALDETIA.ApplicationObject;
 
 namespace WeltaRia
 {
@@ -236,7 +238,7 @@ namespace WeltaRia
             bLoading = true;
             // Resetting under bLoading clears the form without raising dirty events for the closed
             // quote.
-            LoadDefaults(CommonLibrary.Quotation.QuoteStatus.NEW);
+            LoadDefaults(CommonLibrary.Quotation.QuoteStatus.New);
             bLoading = false;
         }
 

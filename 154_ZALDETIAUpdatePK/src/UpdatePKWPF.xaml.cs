@@ -13,12 +13,7 @@ using System.ComponentModel;
 
 using System.Xml.Linq;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Custom.Quotation;
-using ZALDETIA.CommonLibrary.MultiPlatform;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.XamlHelper;
-using ZALDETIA.CommonLibrary.ConfiguratorShared;
-using ZALDETIA.LocFile;
 using WeltaRia;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.UpdatePKBusinessLogic;
@@ -29,7 +24,6 @@ using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using ZALDETIA.HelperClasses;
-using WeltaRia.Quotation;
 using ZALDETIA.GeneralUI;
 using System.Windows.Interop;
 

@@ -1,6 +1,5 @@
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Contact;
 
 namespace ZALDETIA.Contacts.CustomUI
 {

@@ -4,10 +4,7 @@ using System.Threading;
 using System.ComponentModel;
 using System.Windows.Forms;
 using WeltaRia.BusinessLogic;
-using WeltaRia.Interface;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonUI;
-using ZALDETIA.PropertyControls;
 
 namespace WeltaRia.UI
 {
@@ -84,7 +81,7 @@ namespace WeltaRia.UI
                 customControl1.Initialize(BSRDP.NewWindowSet, true, null, true, m_oConfigApp, null);
                 // Custom can only start checked when it is enabled; otherwise number-wide is
                 // selected.
-                optCustom.Checked = optCustom.Enabled && BSRDP.StackingType == StackingTypes.CUSTOM;
+                optCustom.Checked = optCustom.Enabled && BSRDP.StackingType == StackingTypes.Custom;
                 optEnterNumWide.Checked = !optCustom.Checked;
                 //call to refresh visible mullions in customcontrol
                 OnLocationOptChanged();
@@ -119,11 +116,11 @@ namespace WeltaRia.UI
                 {
                     switch (m.MullOrientation)
                     {
-                        case MullOrientations.VERTICAL:
+                        case MullOrientations.Vertical:
                             //needs a vert mull
                             this.m_lVMulls.Add(m);
                             break;
-                        case MullOrientations.HORIZONTAL:
+                        case MullOrientations.Horizontal:
                             //horz
                             this.m_lHMulls.Add(m);
                             break;
@@ -193,13 +190,13 @@ namespace WeltaRia.UI
         {
             // Centre stacking is applied only when BSRDP allows it and the box is ticked.
             bool bCenterCheck = m_BSRDP.AllowCenterStack && this.chkCenterStack.Checked;
-            StackingTypes st = StackingTypes.ONEWIDE;
+            StackingTypes st = StackingTypes.OneWide;
 
             // The ONEWIDE default above is always replaced by this result.
             st = BusinessLogicStacking.DetermineSideBySideStackingType(m_BSRDP, this.optCustom.Checked);
 
             //validate any custom alignment
-            if (st == StackingTypes.CUSTOM && !ValidateCustomAlignment(true))
+            if (st == StackingTypes.Custom && !ValidateCustomAlignment(true))
             {
                 // btnNext has DialogResult OK. Resetting it to None keeps the dialog open so the
                 // user can change the choice.
@@ -287,8 +284,8 @@ namespace WeltaRia.UI
             // from the resources.
             if (Thread.CurrentThread.CurrentCulture.Name == "fr-CA")
             {
-                this.optOneWide.Location = new Point(178, 19);
-                this.optCustom.Location = new Point(178, 19);
+                this.optOneWide.Location = new System.Drawing.Point(178, 19);
+                this.optCustom.Location = new System.Drawing.Point(178, 19);
             }
         }
 		/// <summary>

@@ -6,11 +6,13 @@ using System.Data;
 using System.Drawing;
 using System.Windows.Forms;
 using WeltaRia.Data;
+using ZALDETIA;
 using ZALDETIA.CommonLibrary;
 
 using WeltaRia.BusinessLogic;
 
 using System.Windows.Forms.Integration;
+using Message = System.Windows.Forms.Message;
 
 namespace WeltaRia.UI
 {

@@ -36,7 +36,7 @@ namespace WeltaRia.UI
 
     }
 
-    public static void LaunchInfoLinkViewerForm(string InfoLinkURL, WeltaRia.AppConfig.ParadigmPlusAppConfig ConfiguratorAppConfig, System.Windows.Forms.IWin32Window ParentForm, System.Drawing.Icon FormIcon, string ConfiguratorImagesPath, Window parentWindow)
+    public static void LaunchInfoLinkViewerForm(string InfoLinkURL, WeltaRia.ParadigmPlusAppConfig ConfiguratorAppConfig, System.Windows.Forms.IWin32Window ParentForm, System.Drawing.Icon FormIcon, string ConfiguratorImagesPath, Window parentWindow)
     {
       //First we look to see if the path is relative to our ConfiguratorImagesPath.  If so then we expand it out to the fully qualified path:
       try

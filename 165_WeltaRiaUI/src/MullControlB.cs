@@ -2,10 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 
-using ZALDETIA.BusinessLogic;
-using ZALDETIA.ConfiguratorUIControls;
 using DorroTo.PropControl;
-using WeltaRiaAppConfig;
 using WeltaRia.BusinessLogic;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.CommonQAManagement;

@@ -4,7 +4,6 @@ using System.Windows.Controls;
 using System.Windows.Media.Imaging;
 using WeltaRia.BusinessLogic;
 using System.ComponentModel;
-using WeltaRia.Interface;
 
 namespace WeltaRia.UI
 {
@@ -45,7 +44,7 @@ namespace WeltaRia.UI
         }
         #endregion
 
-        public void UpdateQuickCodePreviewDisplay(QuickCode QuickCode, Boolean QuickCodeDropDownActive, Boolean QuickCodeSelectActive, MultiBrandDataAccess DataAccessDictionary, Interface.ParadigmPlusAppConfig AppConfig)
+        public void UpdateQuickCodePreviewDisplay(QuickCode QuickCode, Boolean QuickCodeDropDownActive, Boolean QuickCodeSelectActive, MultiBrandDataAccess DataAccessDictionary, ParadigmPlusAppConfig AppConfig)
         {
             // Hide for null codes, codes that are not product tree selections, or when neither
             // quick code entry is active. CurrentQuickCode is kept, so returning to the same code
@@ -69,7 +68,7 @@ namespace WeltaRia.UI
             Int32 nBrandID = QuickCode.BrandID;
             Entities.IDataAccess oDataAccess = DataAccessDictionary.All[nBrandID];
             // Brands whose data schema is below 35 get no preview.
-            if (oDataAccess.CurrentSchemaVersion < 35)
+            if ((int)oDataAccess.CurrentSchemaVersion < 35)
             {
                 this.Visibility = System.Windows.Visibility.Hidden;
                 return;

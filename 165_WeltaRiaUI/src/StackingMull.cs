@@ -28,7 +28,7 @@ namespace WeltaRia.UI
 		/// </summary>
 		private bool fRemoveFromBoth = true;
 
-		public StackingMull(AWindowset oWS, Mull oM, WeltaRia.Interface.ParadigmPlusAppConfig appConfig, NumericDisplayParameters NumericDisplayParameters)
+		public StackingMull(AWindowset oWS, Mull oM, WeltaRia.ParadigmPlusAppConfig appConfig, NumericDisplayParameters NumericDisplayParameters)
 		{
 			InitializeComponent();
             this.hpHelpProvider = new System.Windows.Forms.HelpProvider();

@@ -5,10 +5,8 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
-using WeltaRia.UI.Properties;
 using DorroTo.RenderControl;
 using DorroTo.RenderControl.Primes;
-using ZALDETIA.Language;
 
 namespace WeltaRia.UI
 {

@@ -3,8 +3,6 @@ using System;
 using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
-using ZALDETIA.Languages;
-using ZALDETIA.Widgets;
 
 namespace WeltaRia.UI
 {

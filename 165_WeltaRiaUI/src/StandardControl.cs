@@ -3,7 +3,6 @@ using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
 using WeltaRia.BusinessLogic;
-using WeltaRia.Interface;
 using ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.UI

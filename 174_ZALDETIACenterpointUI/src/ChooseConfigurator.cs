@@ -14,6 +14,10 @@ using WeltaRia.ProgrammingPoints;
 
 namespace ZALDETIA.CenterpointUI
 {
+	// WeltaRia has a Point and a Rectangle of its own: the form means the drawing ones.
+	using Point = System.Drawing.Point;
+	using Rectangle = System.Drawing.Rectangle;
+
 	public class ChooseConfigurator : System.Windows.Forms.Form
 	{
         #region private declarations
@@ -477,7 +481,7 @@ namespace ZALDETIA.CenterpointUI
                 //  If the security option has been set to allow users to select any PKVersion, this allows them to...
                 foreach (ConfiguratorStruct oCSChoice in m_alConfigurators)
                 {
-                    if (oCSChoice.ConfiguratorType == ConfiguratorTypes.Configurator && oChoiceList.ContainsChoiceWithConfiguratorID(oCSChoice.ConfiguratorID))
+                    if ((ConfiguratorTypes)oCSChoice.ConfiguratorType == ConfiguratorTypes.Configurator && oChoiceList.ContainsChoiceWithConfiguratorID(oCSChoice.ConfiguratorID))
                     {
                         // Versions are loaded only on the first pass, so rebuilds triggered by the
                         // version combo keep its list and selection. Each call clears the list, so
@@ -573,7 +577,7 @@ namespace ZALDETIA.CenterpointUI
             // is empty. Only local configurators of type Configurator take the chosen version.
             if (this.cboPKVersion.SelectedItem != null)
             {
-                if (oCS.ConfiguratorType == ConfiguratorTypes.Configurator && oCS.ClassToLoad == ConfiguratorClasses.LocalConfigurator)
+                if ((ConfiguratorTypes)oCS.ConfiguratorType == ConfiguratorTypes.Configurator && oCS.ClassToLoad == ConfiguratorClasses.LocalConfigurator)
                 {
                     ConfiguratorStruct oVersionCS = (ConfiguratorStruct)cboPKVersion.SelectedItem;
                     oCS.PKVersion = oVersionCS.PKVersion;
@@ -702,7 +706,7 @@ namespace ZALDETIA.CenterpointUI
 
                 // Only a plain configurator line with no other configuration technology enables
                 // special order, quick code and version.
-                if (m_oConfiguratorStruct.ConfiguratorType == ConfiguratorTypes.Configurator && !oChoice.IsNullChoice && oChoice.OCT == OtherConfigurationTechnologies.None)
+                if ((ConfiguratorTypes)m_oConfiguratorStruct.ConfiguratorType == ConfiguratorTypes.Configurator && !oChoice.IsNullChoice && oChoice.OCT == OtherConfigurationTechnologies.None)
                 {
                     if (!m_bDisableSpecOrder)
                     {
@@ -775,7 +779,7 @@ namespace ZALDETIA.CenterpointUI
             {
                 gbxConfigurators.Enabled = true;
 
-                if (m_oConfiguratorStruct != null && m_oConfiguratorStruct.ConfiguratorType == ConfiguratorTypes.Configurator)
+                if (m_oConfiguratorStruct != null && (ConfiguratorTypes)m_oConfiguratorStruct.ConfiguratorType == ConfiguratorTypes.Configurator)
                 {
                     txtQuickCode.Enabled = true;
                     lblQuickCode.Enabled = true;

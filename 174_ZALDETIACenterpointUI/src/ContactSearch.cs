@@ -276,7 +276,7 @@ namespace ZALDETIA.CenterpointUI
 			
 			// Assumes InitSearch has already created the "Search" category as the first category,
 			// so AppObject must be set before any search or clear runs.
-			foreach (PropAttributeItem item in propControlSearch.Categories[0].AttributePropItems)
+			foreach (PropAttributeItem item in ((PropCategoryItem)propControlSearch.Categories[0]).AttributePropItems)
 			{
 				if (item.Attribute != null && item.Attribute.Trim().Length > 0)
 				{
@@ -325,7 +325,7 @@ namespace ZALDETIA.CenterpointUI
 			textBoxPhoneNumber.Text = string.Empty;
 			txtLastName.Text = string.Empty;
 			txtFirstName.Text = string.Empty;
-			foreach (PropAttributeItem item in propControlSearch.Categories[0].AttributePropItems)
+			foreach (PropAttributeItem item in ((PropCategoryItem)propControlSearch.Categories[0]).AttributePropItems)
 			{
 				item.Attribute = string.Empty;
 			}

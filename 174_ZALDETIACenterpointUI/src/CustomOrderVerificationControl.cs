@@ -289,7 +289,7 @@ namespace ZALDETIA.CenterpointUI
 
 			ctrlNotes.AppObject = AppObject;
 			ctrlNotes.ProgrammingPoints = ProgrammingPoints;
-			ctrlNotes.NoteLocation = QuoteNoteControlLocation.OrderVerification;
+			ctrlNotes.NoteLocation = QuoteNoteControlLocation.Notes;
 			// The handler is removed before it is added because Initialize runs again after each
 			// scheduling. This keeps one subscription on the static event.
 			NotesControl.QuoteNotesChanged -= new NotesControl.OnQuoteNotesControlDataChanged(OnQuoteNotesControlDataChanged);

@@ -5,8 +5,7 @@ using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
 using Paradigm = ZALDETIA.UserManagement;
 using WeltaRia.WebCommon;
-using ZALDETIACalendarControl;
-using ZALDETIA.CommonLibrary.DataValidation;
+using DorroTo.ZALDETIACalendarControl;
 
 namespace ZALDETIA.CenterpointUI 
 {
@@ -410,7 +409,7 @@ namespace ZALDETIA.CenterpointUI
                             // there is no card on file, so no prompt appears.
                             CreditCardTypes eCardType = (CreditCardTypes)oClient.CreditCardType;
                            
-                            if (eCardType != CreditCardTypes.NONE && MessageBox.Show(
+                            if (eCardType != CreditCardTypes.None && MessageBox.Show(
                                 string.Format(CenterpointUIResources.Strings.DoYouWantToUseTheCreditCardForTheClient, this.m_oAppConfig.SystemNameClientSingular)
                                 , CenterpointUIResources.Strings.UseExistingCreditCard, MessageBoxButtons.YesNo) == DialogResult.Yes)
                             {
@@ -434,7 +433,7 @@ namespace ZALDETIA.CenterpointUI
                // number are cleared. The name on card and the address are kept.
                m_oCreditCardInfo.CardNumber = "";
                m_oCreditCardInfo.ExpirationDate = "";
-               m_oCreditCardInfo.CardType = CreditCardTypes.NONE;
+               m_oCreditCardInfo.CardType = CreditCardTypes.None;
                m_oCreditCardInfo.VerificationNumber = "";
             }
             // The last selection is recorded on every path so the next change can be compared with

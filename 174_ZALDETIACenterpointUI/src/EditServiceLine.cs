@@ -1,7 +1,7 @@
 using System;
 using System.Windows.Forms;
 using System.ComponentModel;
-using ZALDETIA.CenterpointUI.CenterpointUIResources;
+using CenterpointUIResources;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.ApplicationObject;

@@ -8,7 +8,6 @@ using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.PelneLor;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.ActiveReportsWrapper;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.PerformanceData;
 using ZALDETIA.CommonLibrary.Quotation;

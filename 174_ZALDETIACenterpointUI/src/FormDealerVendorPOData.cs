@@ -188,7 +188,7 @@ namespace ZALDETIA.CenterpointUI
 			// Warning is accepted like Success. Any other code shows a message, but DVP is still
 			// returned and used to fill the grid.
 			if (retCode != WeltaRia.WebCommon.ReturnCodes.Success && retCode != WeltaRia.WebCommon.ReturnCodes.Warning)
-				ZALDETIA.CommonLibrary.ZALDETIABox.Show(ZALDETIA.CenterpointUI.CenterpointUIResources.Strings.UnableToObtainThePOData, ZALDETIA.CenterpointUI.CenterpointUIResources.Strings.PurchasingInformation);
+				ZALDETIA.CommonLibrary.ZALDETIABox.Show(CenterpointUIResources.Strings.UnableToObtainThePOData, CenterpointUIResources.Strings.PurchasingInformation);
             return DVP;
         }
 

@@ -122,18 +122,18 @@ namespace ZALDETIA.CenterpointUI
             {
                 string quoteName = "";
                 string quoteProjectName = "";
-                int numberOfDrops;
-                int numberOfDeliveredDrops;
-                ZALDETIA.CommonLibrary.Quotation.QuoteStatus quoteStatus;
-                ZALDETIA.CommonLibrary.Quotation.QuoteLocations quoteLocationsCreatedAt;
-                string strQuoteNumber;
-                ZALDETIA.CommonLibrary.Quotation.QuoteErrors quoteErrors;
-                QueueBackgroundProcess queueBackgroundProcess;
+                int numberOfDrops = 0;
+                int numberOfDeliveredDrops = 0;
+                ZALDETIA.CommonLibrary.Quotation.QuoteStatus quoteStatus = ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Open;
+                ZALDETIA.CommonLibrary.Quotation.QuoteLocations quoteLocationsCreatedAt = default(ZALDETIA.CommonLibrary.Quotation.QuoteLocations);
+                string strQuoteNumber = "";
+                ZALDETIA.CommonLibrary.Quotation.QuoteErrors quoteErrors = default(ZALDETIA.CommonLibrary.Quotation.QuoteErrors);
+                QueueBackgroundProcess queueBackgroundProcess = QueueBackgroundProcess.None;
 
                 m_oAppObject.LocalDataAccess.GetQuoteDataForSingleQuote(
-                    quoteid, out quoteName, out quoteProjectName, out quoteStatus
-                  , out quoteLocationsCreatedAt, out strQuoteNumber, out quoteErrors
-                  , out numberOfDeliveredDrops, out numberOfDrops, out queueBackgroundProcess
+                    quoteid, ref quoteName, ref quoteProjectName, ref quoteStatus
+                  , ref quoteLocationsCreatedAt, ref strQuoteNumber, ref quoteErrors
+                  , ref numberOfDeliveredDrops, ref numberOfDrops, ref queueBackgroundProcess
                    );
 
                 // Column 0 stays empty beside the checkbox. The action shows "Order" only for

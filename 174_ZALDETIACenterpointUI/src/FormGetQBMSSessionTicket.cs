@@ -62,7 +62,7 @@ namespace ZALDETIA.CenterpointUI
 
             // The browser is shown modally, so this dialog cannot be typed into until the user
             // closes that page.
-            Form webBrowserForm = new ZALDETIA.GeneralUI.FormFENMEROWebBrowser(this.Icon, new Uri(url), new List<String>(), false);
+            Form webBrowserForm = new ZALDETIA.CommonLibrary.FormFENMEROWebBrowser(this.Icon, new Uri(url), new List<String>(), false);
             webBrowserForm.TopMost = false;
             webBrowserForm.ShowDialog();
         }

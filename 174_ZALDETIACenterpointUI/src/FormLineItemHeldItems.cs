@@ -7,7 +7,6 @@ using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonUI;
 using TenTec.Windows.iGridLib;
 
 namespace ZALDETIA.CenterpointUI

@@ -69,7 +69,7 @@ namespace ZALDETIA.CenterpointUI
             // A minimum of double.MinValue or a maximum of double.MaxValue counts as unset and
             // leaves its box blank. A blank box then fails TryParse in ValidateData, so it must be
             // filled before Accept succeeds.
-            m_oAppObject.RemoteDataAccessSQL.GetSystemMarginSettings(ref m_dMinPct, ref m_dMaxPct, ref m_dMinAmt, ref m_dMaxAmt);
+            m_oAppObject.RemoteDataAccessSQL.GetSystemMarginSettings(out m_dMinPct, out m_dMaxPct, out m_dMinAmt, out m_dMaxAmt);
             // This is stored as a fraction and shown as a percentage, so 0.15 displays as 15.
             // ToString and the later TryParse both use the current culture.
             if (m_dMinPct != double.MinValue) { this.txtMinMarkupPct.Text = (m_dMinPct * 100).ToString(); }

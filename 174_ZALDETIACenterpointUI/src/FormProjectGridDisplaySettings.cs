@@ -3,8 +3,6 @@ using ZALDETIA.ApplicationObject;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
 using System.Windows.Forms.Design;
-using CenterpointUI;
-using ZALDETIA.CommonUI;
 
 namespace ZALDETIA.CenterpointUI
 {

@@ -285,7 +285,7 @@ namespace ZALDETIA.CenterpointUI
 
 			#region Populate the GUI usign the data gathered on the networks
 			//Associated clients
-			ClientSelectionListSQL oClientSelectionListSQL = AppObject.RemoteDataAccessSQL.GetPromotionClientList(m_oPromotion.ID);
+			ClientDataLimitedList oClientSelectionListSQL = AppObject.RemoteDataAccessSQL.GetPromotionClientList(m_oPromotion.ID);
 			foreach(ClientDataLimited oClientInfo in oClientSelectionListSQL)
 			{
 				AddClientToList(oClientInfo, listViewAssociatedClients);
@@ -326,7 +326,7 @@ namespace ZALDETIA.CenterpointUI
 		private void buttonLoadClients_Click(object sender, EventArgs e)
 		{
 			Cursor.Current = Cursors.WaitCursor;
-			ClientSelectionListSQL clients = AppObject.RemoteDataAccessSQL.GetClientsNamesAndIntegrationIDs(null);
+			ClientDataLimitedList clients = AppObject.RemoteDataAccessSQL.GetClientsNamesAndIntegrationIDs(null);
 			foreach(ClientDataLimited clientData in clients)
 			{
 				// Clients already in either list are skipped, so clicking Load again adds no

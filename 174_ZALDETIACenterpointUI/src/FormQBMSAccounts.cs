@@ -1,9 +1,7 @@
 using System;
 using ZALDETIA.ApplicationObject;
 using System.Windows.Forms;
-using ZALDETIA.CommonUI;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.LogUtility;
 
 namespace ZALDETIA.CenterpointUI
 {

@@ -1,4 +1,5 @@
 using System;
+using Strings = CenterpointUIResources.Strings;
 using System.Data.SqlTypes;
 using System.Drawing;
 using System.Text;
@@ -8,7 +9,6 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 
-using Strings = ZALDETIA.CenterpointUI.CenterpointUIResources.Strings;
 
 namespace ZALDETIA.CenterpointUI
 {

@@ -5,7 +5,7 @@ using System.Drawing;
 using System.Text;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CenterpointUI.CenterpointUIResources;
+using CenterpointUIResources;
 
 namespace ZALDETIA.CenterpointUI
 {

@@ -72,7 +72,7 @@ namespace ZALDETIA.CenterpointUI
             }
             else
             {
-                if (appObject.RemoteDataAccess.GetQuotePaymentsToRefundForClient(quote.ClientID, ref m_alQuotePayments) != ReturnCodes.SUCCESS)
+                if (appObject.RemoteDataAccess.GetQuotePaymentsToRefundForClient(quote.ClientID, out m_alQuotePayments) != ReturnCodes.SUCCESS)
                 {
                     // On failure only the message is shown. The count check below then decides how
                     // the dialog looks.
@@ -86,7 +86,7 @@ namespace ZALDETIA.CenterpointUI
             {
                 this.chkShowAllPaymentsForClient.Visible = false;
                 this.btnAccept.Visible = false;
-                this.btnCancel.Text = GeneralUIResources.Strings.CloseButton;
+                this.btnCancel.Text = ZALDETIA.GeneralUI.GeneralUIResources.Strings.CloseButton;
             }
             else
             {

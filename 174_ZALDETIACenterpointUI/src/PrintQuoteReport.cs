@@ -11,21 +11,23 @@ using ZALDETIA.ActiveReports;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationPrefs;
-using ZALDETIA.CenterpointUIResources;
+using CenterpointUIResources;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.PerformanceData;
-using ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic;
+using static ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.IInvoiceCreator;
-using ZALDETIA.IRemoteDataAccess;
 using ZALDETIA.IReportInterface;
-using ZALDETIA.IVendorRemoteInterface;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.Reporting;
 
 namespace ZALDETIA.CenterpointUI
 {
+    // Inside ZALDETIA the bare names would find the namespaces of these interfaces first.
+    using IDataAccess = ZALDETIA.IDataAccess.IDataAccess;
+    using IInvoiceCreator = ZALDETIA.IInvoiceCreator.IInvoiceCreator;
+
     /// <summary>
     /// This class will print/fax/etc the quote report for the quote object that it is passed.  This class
     /// differs from GenerateInvoice in that we are printing one quote at a time from a fairly well 

@@ -631,7 +631,7 @@ namespace ZALDETIA.CenterpointUI
                     ProjectConfigQuestion configQ = null;
                     // Every ID with a control came from this list, so configQ is expected to be
                     // found.
-                    m_oQsConfig.GetQuestionByID(iQID, ref configQ);
+                    m_oQsConfig.GetQuestionByID(iQID, out configQ);
                     // Dates are stored as MM/dd/yyyy in the invariant culture, the format
                     // SetUpDatePickerControlAnswer parses. DateTime.MinValue is stored as an empty
                     // answer.

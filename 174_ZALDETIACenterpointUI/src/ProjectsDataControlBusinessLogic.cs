@@ -96,14 +96,14 @@ namespace ZALDETIA.CenterpointUI
 
         if (appObject.User.Manufacturer)
         {
-          result = appObject.RemoteDataAccessSQL.GetProjectLock(project.ProjectID, appObject.User.UserID, false, ref reason);
+          result = appObject.RemoteDataAccessSQL.GetProjectLock(project.ProjectID, appObject.User.UserID, false, out reason);
           //If result is locked by other user, then see if we are allowed to steal it.
           if ((result == LockReason.LockedByOtherUser) && allowUpdate)
           {
             // Asks the user before requesting the lock again with the force flag set. Only
             // internal users get this option.
             if (DialogResult.Yes == ZALDETIABox.Show(CenterpointUIResources.Strings.ProjectIsLockedAndWouldYouLikeToStealMessage, CenterpointUIResources.Strings.ProjectInformation, MessageBoxButtons.YesNo))
-              result = appObject.RemoteDataAccessSQL.GetProjectLock(project.ProjectID, appObject.User.UserID, true, ref reason);
+              result = appObject.RemoteDataAccessSQL.GetProjectLock(project.ProjectID, appObject.User.UserID, true, out reason);
           }
         }
         else
@@ -174,7 +174,7 @@ namespace ZALDETIA.CenterpointUI
         }
 
         if (project.ProjectID >= 0)
-          appObject.RemoteDataAccessSQL.GetProjectLastServerUpdateAndHashcode(project.ProjectID, ref dtServerLastUpdate, ref iServerHash);
+          appObject.RemoteDataAccessSQL.GetProjectLastServerUpdateAndHashcode(project.ProjectID, out dtServerLastUpdate, out iServerHash);
       }
       else
       {
@@ -188,7 +188,7 @@ namespace ZALDETIA.CenterpointUI
         if (project.ProjectID >= 0)
         {
           bool wasAdded = false;
-          appObject.RemoteDataAccess.GetProjectLastServerUpdateAndHashCode(project.ProjectID, ref dtServerLastUpdate, ref iServerHash, ref wasAdded);
+          appObject.RemoteDataAccess.GetProjectLastServerUpdateAndHashCode(project.ProjectID, out dtServerLastUpdate, out iServerHash, out wasAdded);
         }
       }
     }
@@ -213,7 +213,7 @@ namespace ZALDETIA.CenterpointUI
       //First make sure that we own the lock before attempting to unlock.
       if (appObject.User.Manufacturer)
         getLockResult = appObject.RemoteDataAccessSQL.GetProjectLock(project.ProjectID,
-          appObject.User.UserID, false, ref reason);
+          appObject.User.UserID, false, out reason);
       else
         appObject.RemoteDataAccess.GetProjectLock(project.ProjectID,
           appObject.User.UserID, false, ref getLockResult, ref reason);
@@ -412,7 +412,7 @@ namespace ZALDETIA.CenterpointUI
 
         if (string.IsNullOrEmpty(failMsg) && project.ProjectID != -1 && !added)
         {
-          getLockResult = appObject.RemoteDataAccessSQL.GetProjectLock(project.ProjectID, appObject.User.UserID, false, ref reason);
+          getLockResult = appObject.RemoteDataAccessSQL.GetProjectLock(project.ProjectID, appObject.User.UserID, false, out reason);
           if (getLockResult == LockReason.Unlocked)
           {
             if (!appObject.RemoteDataAccessSQL.UpdateProjectName(project.ProjectID, newName))

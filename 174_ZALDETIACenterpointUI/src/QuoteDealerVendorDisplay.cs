@@ -315,7 +315,7 @@ namespace ZALDETIA.CenterpointUI
 		{
 			DealerVendorMessageList dealerVendorMessageList = new DealerVendorMessageList();
 			var dealerVendorQuote = (DealerVendorQuote)dvr.Tag;
-			var dealerVendorProcessList = m_oAppObject.VendorProcessList;
+			var dealerVendorProcessList = (DealerVendorProcessList)m_oAppObject.VendorProcessList;
 			var dealerVendorProcess = dealerVendorProcessList.GetVendor(dealerVendorQuote.VendorID);
 			var usePuppyDealer = false;
 
@@ -327,7 +327,7 @@ namespace ZALDETIA.CenterpointUI
 			oInputParams.QuoteInputData.QuoteID = dealerVendorQuote.QuoteID;
 
 			DealerVendorRemoteDataAccessOutputParameter oOutput;
-			usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.LEADTIMEGRAB, oInputParams, out oOutput, ref bWaitForAction);
+			usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.LEADTIMEGRAB, oInputParams, out oOutput, out bWaitForAction);
 
 			// check completion 
 			if (bWaitForAction)
@@ -363,7 +363,7 @@ namespace ZALDETIA.CenterpointUI
 		{
 			DealerVendorMessageList dealerVendorMessageList = new DealerVendorMessageList();
 			var dealerVendorQuote = (DealerVendorQuote)dvr.Tag;
-			var dealerVendorProcessList = m_oAppObject.VendorProcessList;
+			var dealerVendorProcessList = (DealerVendorProcessList)m_oAppObject.VendorProcessList;
 			var dealerVendorProcess = dealerVendorProcessList.GetVendor(dealerVendorQuote.VendorID);
 			var usePuppyDealer = false;
 
@@ -371,11 +371,11 @@ namespace ZALDETIA.CenterpointUI
 			var bWaitForAction = true;
 
 			var oInputParams = new DealerVendorRemoteDataAccessInputParameter();
-			oInputParams.QuoteInputData = new QuoteInputData(ParadigmPlus.RunFunctionAction.DOWNLOADQUOTE);
+			oInputParams.QuoteInputData = new QuoteInputData(ParadigmPlus.RunFunctionAction.DownloadQuote);
 			oInputParams.QuoteInputData.QuoteID = dealerVendorQuote.QuoteID;
 
 			DealerVendorRemoteDataAccessOutputParameter oOutput;
-			usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.DOWNLOADQUOTE, oInputParams, out oOutput, ref bWaitForAction);
+			usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.DownloadQuote, oInputParams, out oOutput, out bWaitForAction);
 
 			// check completion 
 			if (bWaitForAction)
@@ -406,7 +406,7 @@ namespace ZALDETIA.CenterpointUI
 		{
 			DealerVendorMessageList dealerVendorMessageList = new DealerVendorMessageList();
 			var dealerVendorQuote = (DealerVendorQuote)dvr.Tag;
-			var dealerVendorProcessList = m_oAppObject.VendorProcessList;
+			var dealerVendorProcessList = (DealerVendorProcessList)m_oAppObject.VendorProcessList;
 			var dealerVendorProcess = dealerVendorProcessList.GetVendor(dealerVendorQuote.VendorID);
 
 			if (CanQuoteActionBePerformed(dealerVendorQuote.Quote, QuoteStatus.Contracted))
@@ -417,11 +417,11 @@ namespace ZALDETIA.CenterpointUI
 				var bWaitForAction = true;
 
 				var oInputParams = new DealerVendorRemoteDataAccessInputParameter();
-				oInputParams.QuoteInputData = new QuoteInputData(ParadigmPlus.RunFunctionAction.CONTRACTQUOTE);
+				oInputParams.QuoteInputData = new QuoteInputData(ParadigmPlus.RunFunctionAction.ContractQuote);
 				oInputParams.QuoteInputData.QuoteID = dealerVendorQuote.QuoteID;
 
 				DealerVendorRemoteDataAccessOutputParameter oOutput;
-				usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.CONTRACTQUOTE, oInputParams, out oOutput, ref bWaitForAction);
+				usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.ContractQuote, oInputParams, out oOutput, out bWaitForAction);
 
 				// check completion 
 				if (bWaitForAction)
@@ -459,7 +459,7 @@ namespace ZALDETIA.CenterpointUI
 		{
 			DealerVendorMessageList dealerVendorMessageList = new DealerVendorMessageList();
 			var dealerVendorQuote = (DealerVendorQuote)dvr.Tag;
-			var dealerVendorProcessList = m_oAppObject.VendorProcessList;
+			var dealerVendorProcessList = (DealerVendorProcessList)m_oAppObject.VendorProcessList;
 			var dealerVendorProcess = dealerVendorProcessList.GetVendor(dealerVendorQuote.VendorID);
 
 			if (CanQuoteActionBePerformed(dealerVendorQuote.Quote, QuoteStatus.Booked))
@@ -470,11 +470,11 @@ namespace ZALDETIA.CenterpointUI
 				var bWaitForAction = true;
 
 				var oInputParams = new DealerVendorRemoteDataAccessInputParameter();
-				oInputParams.QuoteInputData = new QuoteInputData(ParadigmPlus.RunFunctionAction.BOOKQUOTE);
+				oInputParams.QuoteInputData = new QuoteInputData(ParadigmPlus.RunFunctionAction.BookQuote);
 				oInputParams.QuoteInputData.QuoteID = dealerVendorQuote.QuoteID;
 
 				DealerVendorRemoteDataAccessOutputParameter oOutput;
-				usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.BOOKQUOTE, oInputParams, out oOutput, ref bWaitForAction);
+				usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.BookQuote, oInputParams, out oOutput, out bWaitForAction);
 
 				// check completion 
 				if (bWaitForAction)
@@ -514,7 +514,7 @@ namespace ZALDETIA.CenterpointUI
 		{
 			DealerVendorMessageList dealerVendorMessageList = new DealerVendorMessageList();
 			var dealerVendorQuote = (DealerVendorQuote)dvr.Tag;
-			var dealerVendorProcessList = m_oAppObject.VendorProcessList;
+			var dealerVendorProcessList = (DealerVendorProcessList)m_oAppObject.VendorProcessList;
 			var dealerVendorProcess = dealerVendorProcessList.GetVendor(dealerVendorQuote.VendorID);
 
 			if (CanQuoteActionBePerformed(dealerVendorQuote.Quote, QuoteStatus.Engineered))
@@ -525,11 +525,11 @@ namespace ZALDETIA.CenterpointUI
 				var bWaitForAction = true;
 
 				var oInputParams = new DealerVendorRemoteDataAccessInputParameter();
-				oInputParams.QuoteInputData = new QuoteInputData(ParadigmPlus.RunFunctionAction.ENGINEERQUOTE);
+				oInputParams.QuoteInputData = new QuoteInputData(ParadigmPlus.RunFunctionAction.EngineerQuote);
 				oInputParams.QuoteInputData.QuoteID = dealerVendorQuote.QuoteID;
 
 				DealerVendorRemoteDataAccessOutputParameter oOutput;
-				usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.ENGINEERQUOTE, oInputParams, out oOutput, ref bWaitForAction);
+				usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.EngineerQuote, oInputParams, out oOutput, out bWaitForAction);
 
 				// check completion 
 				if (bWaitForAction)
@@ -567,7 +567,7 @@ namespace ZALDETIA.CenterpointUI
 		{
 			DealerVendorMessageList dealerVendorMessageList = new DealerVendorMessageList();
 			var dealerVendorQuote = (DealerVendorQuote)dvr.Tag;
-			var dealerVendorProcessList = m_oAppObject.VendorProcessList;
+			var dealerVendorProcessList = (DealerVendorProcessList)m_oAppObject.VendorProcessList;
 			var dealerVendorProcess = dealerVendorProcessList.GetVendor(dealerVendorQuote.VendorID);
 
 			if (CanQuoteActionBePerformed(dealerVendorQuote.Quote, QuoteStatus.Ordered))
@@ -578,11 +578,11 @@ namespace ZALDETIA.CenterpointUI
 				var bWaitForAction = true;
 
 				var oInputParams = new DealerVendorRemoteDataAccessInputParameter();
-				oInputParams.QuoteInputData = new QuoteInputData(ParadigmPlus.RunFunctionAction.ORDERQUOTE);
+				oInputParams.QuoteInputData = new QuoteInputData(ParadigmPlus.RunFunctionAction.OrderQuote);
 				oInputParams.QuoteInputData.QuoteID = dealerVendorQuote.QuoteID;
 
 				DealerVendorRemoteDataAccessOutputParameter oOutput;
-				usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.ORDERQUOTE, oInputParams, out oOutput, ref bWaitForAction);
+				usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.OrderQuote, oInputParams, out oOutput, out bWaitForAction);
 
 				// check completion 
 				if (bWaitForAction)
@@ -620,7 +620,7 @@ namespace ZALDETIA.CenterpointUI
 		{
 			DealerVendorMessageList dealerVendorMessageList = new DealerVendorMessageList();
 			var dealerVendorQuote = (DealerVendorQuote)dvr.Tag;
-			var dealerVendorProcessList = m_oAppObject.VendorProcessList;
+			var dealerVendorProcessList = (DealerVendorProcessList)m_oAppObject.VendorProcessList;
 			var dealerVendorProcess = dealerVendorProcessList.GetVendor(dealerVendorQuote.VendorID);
 
 			if (CanQuoteActionBePerformed(dealerVendorQuote.Quote, QuoteStatus.Certified))
@@ -631,11 +631,11 @@ namespace ZALDETIA.CenterpointUI
 				var bWaitForAction = true;
 
 				var oInputParams = new DealerVendorRemoteDataAccessInputParameter();
-				oInputParams.QuoteInputData = new QuoteInputData(ParadigmPlus.RunFunctionAction.CERTIFYQUOTE);
+				oInputParams.QuoteInputData = new QuoteInputData(ParadigmPlus.RunFunctionAction.CertifyQuote);
 				oInputParams.QuoteInputData.QuoteID = dealerVendorQuote.QuoteID;
 
 				DealerVendorRemoteDataAccessOutputParameter oOutput;
-				usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.CERTIFYQUOTE, oInputParams, out oOutput, ref bWaitForAction);
+				usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.CertifyQuote, oInputParams, out oOutput, out bWaitForAction);
 
 				// check completion 
 				if (bWaitForAction)
@@ -789,7 +789,7 @@ namespace ZALDETIA.CenterpointUI
 						{
 							oLIM.VendorIndependentPricing = false;
 						} 
-						foreach (var oLine in oLIM.LineItems) 
+						foreach (clsLineItem oLine in oLIM.LineItems) 
 						{
 							switch (resetVendorIndependentPricing) 
 							{
@@ -848,7 +848,7 @@ namespace ZALDETIA.CenterpointUI
 				return;
 			}
 
-			var dealerVendorProcessList = m_oAppObject.VendorProcessList;
+			var dealerVendorProcessList = (DealerVendorProcessList)m_oAppObject.VendorProcessList;
 			var dealerVendorProcess = dealerVendorProcessList.GetVendor(dv.VendorID);
 
 			if (dealerVendorProcess == null)
@@ -881,10 +881,10 @@ namespace ZALDETIA.CenterpointUI
 				oInputParams.QuoteInputData = InputData;
 				// The caller's InputData object is reused and its Action is overwritten, so the
 				// same instance must not be shared with another pending request.
-				oInputParams.QuoteInputData.Action = RunFunctionAction.EDITQUOTE;
+				oInputParams.QuoteInputData.Action = RunFunctionAction.EditQuote;
 
 				DealerVendorRemoteDataAccessOutputParameter oOutput;
-				usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.EDITQUOTE, oInputParams, out oOutput, ref bWaitForAction);
+				usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.EditQuote, oInputParams, out oOutput, out bWaitForAction);
 
 				// check completion 
 				if (bWaitForAction)
@@ -937,7 +937,7 @@ namespace ZALDETIA.CenterpointUI
 										m_oAppObject.UpdateMarginFromQuote(oChangedLIM, m_oQuote, true, m_bUseCustomerListPriceCodes);
 
 
-										foreach (var item in oChangedLIM.LineItems)
+										foreach (clsLineItem item in oChangedLIM.LineItems)
 										{
 											// The extended price is recomputed for every line and,
 											// through recursion, every sub-line. The markup type
@@ -1011,7 +1011,7 @@ namespace ZALDETIA.CenterpointUI
 		/// </summary>
 		private void CreateNewQuote(DealerVendorQuote dv, QuoteInputData InputData)
 		{
-			var dealerVendorProcessList = m_oAppObject.VendorProcessList;
+			var dealerVendorProcessList = (DealerVendorProcessList)m_oAppObject.VendorProcessList;
 			var dealerVendorProcess = dealerVendorProcessList.GetVendor(dv.VendorID);
 
 			// start the vendor process
@@ -1033,11 +1033,11 @@ namespace ZALDETIA.CenterpointUI
 			var oInputParams = new DealerVendorRemoteDataAccessInputParameter();
 			// A fresh input object carrying only the action and quote ID is sent. The PO number,
 			// names and pricing preferences set on InputData above are not passed to the vendor.
-			oInputParams.QuoteInputData = new QuoteInputData(ParadigmPlus.RunFunctionAction.NEWQUOTE);
+			oInputParams.QuoteInputData = new QuoteInputData(ParadigmPlus.RunFunctionAction.NewQuote);
 			oInputParams.QuoteInputData.QuoteID = dv.QuoteID;
 
 			DealerVendorRemoteDataAccessOutputParameter oOutput;
-			usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.NEWQUOTE, oInputParams, out oOutput, ref bWaitForAction);
+			usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.NewQuote, oInputParams, out oOutput, out bWaitForAction);
 
 			// check completion 
 			if (bWaitForAction)
@@ -1088,7 +1088,7 @@ namespace ZALDETIA.CenterpointUI
 		public bool CopyLineAcrossQuotes(Guid originQuoteID, QuoteCopyOptions options, int vendorID)
 		{
 			bool actionFailed = false;
-			var dealerVendorProcessList = m_oAppObject.VendorProcessList;
+			var dealerVendorProcessList = (DealerVendorProcessList)m_oAppObject.VendorProcessList;
 			var dealerVendorProcess = dealerVendorProcessList.GetVendor(vendorID);
 
 			if (dealerVendorProcess.IsValid && dealerVendorProcess.HasLoginAndPath)
@@ -1126,7 +1126,7 @@ namespace ZALDETIA.CenterpointUI
 				bool waitForAction = true;
 
 				DealerVendorRemoteDataAccessOutputParameter oOutput;
-				usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.EDITLINECOPYACROSSQUOTE, oInputParams, out oOutput, ref waitForAction);
+				usePuppyDealer = dealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(m_oAppObject.AppConfig, dealerVendorProcess, ParadigmPlus.RunFunctionAction.EDITLINECOPYACROSSQUOTE, oInputParams, out oOutput, out waitForAction);
 
 				// check completion 
 				if (waitForAction)

@@ -7,13 +7,10 @@ using System.Globalization;
 using System.Linq;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.SqlHelpers;
 using ZALDETIA.LocalDataAccess;
-using ZALDETIA.LogUtility;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.RemoteDataAccess.ReturnStructures;
 using ZALDETIA.ApplicationObject;
 using WeltaRia.WebCommon;
 

@@ -15,11 +15,9 @@ using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.QuoteManagement;
 using WeltaRia.ProgrammingPoints;
-using ZALDETIA.CommonLibrary.ProgrammingParameters;
 using WeltaRia.Log;
 using WeltaRia.VersionInfo;
-using ZALDETIA.CenterpointUI.CenterpointUIResources;
-using ZALDETIA.CommonLibrary.CodeContracts;
+using CenterpointUIResources;
 using WeltaRia.DaltaRix;
 using ZALDETIA.RemoteDataAccess;
 
@@ -829,7 +827,7 @@ namespace ZALDETIA.CenterpointUI
                     int timeoutValue = 0;
                     // Rechecks the queued action after locking. If it no longer matches the action
                     // the list was built with, the quote is reported as already processed.
-                    QueueBackgroundProcess dbProcess = m_oAppObject.LocalDataAccess.GetQuoteBackgroundProcess(tag.UploadQuoteData.QuoteID, ref uploadUserID, ref timeoutValue);
+                    QueueBackgroundProcess dbProcess = m_oAppObject.LocalDataAccess.GetQuoteBackgroundProcess(tag.UploadQuoteData.QuoteID, out uploadUserID, out timeoutValue);
                     if (processRequested != dbProcess)
                     {
                         message = Strings.UploadQuotesThreadForm_QuotesAlreadyProcessed;
@@ -1027,7 +1025,7 @@ namespace ZALDETIA.CenterpointUI
 
                     Guid uploadUserID = Guid.Empty;
                     int timeoutValue = 0;
-                    QueueBackgroundProcess dbProcess = m_oAppObject.LocalDataAccess.GetQuoteBackgroundProcess(tag.UploadQuoteData.QuoteID, ref uploadUserID, ref timeoutValue);
+                    QueueBackgroundProcess dbProcess = m_oAppObject.LocalDataAccess.GetQuoteBackgroundProcess(tag.UploadQuoteData.QuoteID, out uploadUserID, out timeoutValue);
                     if (processRequested != dbProcess)
                     {
                         message = "Quote has already been processed";
@@ -1093,7 +1091,7 @@ namespace ZALDETIA.CenterpointUI
                             var tmpTemplate = new clsTemplate();
                             tmpTemplate = m_oAppObject.LocalDataAccess.GetTemplateByQuoteID(quotation.QuotationID);
                             bool taskStatus = false;
-                            m_oAppObject.RemoteDataAccess.SaveTemplate(tmpTemplate, ref taskStatus);
+                            m_oAppObject.RemoteDataAccess.SaveTemplate(tmpTemplate, out taskStatus);
                         }
                         m_oAppObject.LocalDataAccess.AddSmartQuote(quotation, quotation.PIT.gUserID);
                         

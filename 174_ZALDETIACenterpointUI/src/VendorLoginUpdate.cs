@@ -7,7 +7,7 @@ using System.IO;
 using System.Threading;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.CenterpointUI.CenterpointUIResources;
+using CenterpointUIResources;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.DealerVendor;
 using ZALDETIA.GeneralUI;

@@ -4,13 +4,10 @@ using System.Threading;
 using System.Windows.Forms;
 using System.Drawing;
 
-using ZALDETIA.Language;
-using ZALDETIA.Services;
 using ZALDETIA.LocalDataAccess;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.DealerVendor;
 using WeltaRia;
 using WeltaRia.ProgrammingPoints;
 

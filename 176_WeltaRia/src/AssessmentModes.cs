@@ -3,5 +3,7 @@ namespace WeltaRia
     /// <summary>
     /// Assessment modes; No is the default value 0.
     /// </summary>
-    public enum AssessmentModes { No, New, NewFromCopy, Edit }
+    public enum AssessmentModes { No, New, NewFromCopy, Edit,
+        // The configurator call names these too: a line with an assessment and no configuration yet, and a check of an assessment.
+        PreConfigure, VERIFY_ASSESSMENT }
 }

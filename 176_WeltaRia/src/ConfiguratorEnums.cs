@@ -8,5 +8,12 @@ namespace WeltaRia
     /// <summary>
     /// Normal is 0 and is the default when no code has been set.
     /// </summary>
-    public enum ConfiguratorReturnCode { Normal, Cancel, Error, SwitchConfigurators, SwitchConfiguratorsForEdit, Default = Normal }
+    public enum ConfiguratorReturnCode { Normal, Cancel, Error, SwitchConfigurators, SwitchConfiguratorsForEdit, Default = Normal,
+        // Named by the configurator call: the user took the current lines over, and the line's configuration was not found or is of another version.
+        ChoiceUseCurrentRead = 5, ConfigurationNotFound, ConfigurationVersionWrong,
+        // Members the business logic names (appended).
+        CompletedNormally = 8,
+        EndedAfterException = 9,
+        UserCanceledSession = 10
+}
 }

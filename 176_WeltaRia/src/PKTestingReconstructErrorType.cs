@@ -33,7 +33,11 @@ namespace WeltaRia
         /// <summary>
         /// Occurs when the Reconstruction utility ran into an unhandled error.
         /// </summary>
-        UnhandledException
-
+        UnhandledException,
+        // Members the business logic names (appended).
+        Full = 6,
+        InfiniteLoop = 7,
+        Minor = 8,
+        NoConfiguration = 9
     }
 }

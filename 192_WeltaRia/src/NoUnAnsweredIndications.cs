@@ -11,6 +11,9 @@ namespace WeltaRia
         SelectFirstWrapping ,
         SelectAllUnits,
         DisplayUnitIsCompleteMessage ,
-        DoNothing 
+        DoNothing,
+        // Members the business logic names (appended).
+        AsyncDataCrunch = 7,
+        SyncDataCruch = 8
     }
 }

@@ -28,7 +28,19 @@ namespace WeltaRia
         LayoutEngine = Default,
         LeftHand = Default,
         Either = User,
-        NA = None
+        NA = None,
+        // Members the business logic names (appended).
+        Back_End = BACKEND,
+        Auto_Answer = 19,
+        EngineeringRule = 20,
+        FilterDefault = 21,
+        Frontend = 22,
+        PredictiveAnswer = 23,
+        PreviouslySelectedAnswer = 24,
+        ProductDefault = 25,
+        QuestionDefault = 26,
+        ReconstructWindowGroup = 27,
+        UserSelection = 28
     }
 
     public enum AssemblyTypes
@@ -85,7 +97,13 @@ namespace WeltaRia
         GrillePattern = GrillePatternQuestion,
         Grille = GrilleQuestion,
         Question = WindowQuestion,
-        Wrapping = WrappingQuestion
+        Wrapping = WrappingQuestion,
+        // Members the business logic names (appended).
+        GrilleDetailsQuestions = 15,
+        GrilleTypeQuestion = 16,
+        MullExtensibleQuestion = 17,
+        OrderAndRoomCaptureQuestions = 18,
+        WindowSetQuestion = 19
     }
 
     public enum CalculateStartYsVersions
@@ -96,7 +114,11 @@ namespace WeltaRia
         GroupedPositions,
         MulledOnly,
         StartYsDoneWithDrawMeCalls,
-        ShelfPosition
+        ShelfPosition,
+        // Members the business logic names (appended).
+        V2 = 7,
+        Version0 = 8,
+        Version1 = 9
     }
 
     public enum CommonLock
@@ -109,7 +131,10 @@ namespace WeltaRia
         AutoScale,
         Confirmation, UseLockingProperty,
         AlwaysLocked = Locked,
-        AlwaysUnLocked = Unlocked
+        AlwaysUnLocked = Unlocked,
+        // Members the business logic names (appended).
+        LockCommon = 8,
+        OnCommon = 9
     }
 
     public enum CommonLogicValues
@@ -125,7 +150,13 @@ namespace WeltaRia
         SometimesVisible, CommonIfPossible, VisibleInBothCommonOnly, ClearAlwaysVisible, ClearSometimesVisible, ExistenceOnly,
         Relevant = AlwaysDisplay,
         AlwaysVisible = AlwaysDisplay,
-        NeverVisible = NeverDisplay
+        NeverVisible = NeverDisplay,
+        // Members the business logic names (appended).
+        ALWAYS_DISPLAY = AlwaysDisplay,
+        Common = 14,
+        Display = 15,
+        ReadyOnly = 16,
+        VisibilityHide = 17
     }
 
     public enum CompiledPKDLLTypes
@@ -201,7 +232,9 @@ namespace WeltaRia
     {
         Expanded,
         Collapsed,
-        Normal = Expanded
+        Normal = Expanded,
+        // Members the business logic names (appended).
+        DEFAULT_TO_EXPANDED = 2
     }
 
     /// <summary>
@@ -222,7 +255,17 @@ namespace WeltaRia
         Exterior,
         Interior,
         Unknown = NotSupported,
-        Paired = NotSupported
+        Paired = NotSupported,
+        // Members the business logic names (appended).
+        Backface = 6,
+        DoesNotFace = 7,
+        Frontface = 8,
+        Inside = 9,
+        Inward = 10,
+        None = 11,
+        Outside = 12,
+        Outward = 13,
+        Unspecified = 14
     }
 
     /// <summary>
@@ -446,6 +489,10 @@ namespace WeltaRia
         NumberHigh,
         Other,
         Look,
+        // Members the business logic names (appended).
+        FramedWidth = 4,
+        NumberWideSide = 5,
+        WindowWidthDecimal = 6
     }
 
     public enum LimitationUserTypes
@@ -526,7 +573,16 @@ namespace WeltaRia
         sill,
         Both,
         MT_CallHeight = CalloutHeight,
-        MT_CallWidth = CalloutWidth
+        MT_CallWidth = CalloutWidth,
+        // Members the business logic names (appended).
+        ActualWidthMeasurement = 51,
+        CallHeight = 52,
+        CallWidth = 53,
+        EuroOpenHerraje = 54,
+        GlideHerraje = 55,
+        HeightMeasurement = 57,
+        MULL = 58,
+        WidthMeasurement = 59
     }
 
     public enum MirrorMullTypes
@@ -552,7 +608,9 @@ namespace WeltaRia
         Door,
         Hmull = Horizontal,
         Vmull = Vertical,
-        Interior = Horizontal
+        Interior = Horizontal,
+        // Members the business logic names (appended).
+        Horizonal = Horizontal
     }
 
     /// <summary>
@@ -599,7 +657,10 @@ namespace WeltaRia
         CurrentRow = AlignedWith,
         Height = AlignedWith,
         Dynamic = Custom,
-        Unknown = None
+        Unknown = None,
+        // Members the business logic names (appended).
+        CustomMull = 19,
+        Default = 20
     }
 
     /// <summary>
@@ -632,7 +693,21 @@ namespace WeltaRia
         PKManaged,
         SingleFrame,
         StandardStack = StandardStacking,
-        SidebySide = AddSideBySide
+        SidebySide = AddSideBySide,
+        // Members the business logic names (appended).
+        CustomMulling = 10,
+        DesignWindows = 11,
+        DesignWindowset = 12,
+        FullySpecified = 13,
+        MullingGrid = 14,
+        MullingInTheTree = 15,
+        Normal = 16,
+        ProvideDimensions = 17,
+        Stacked = 18,
+        Stacking = 19,
+        Standard = 20,
+        // Members the business logic names (appended).
+        StackingMulling = 21
     }
 
     public enum NomenclatureRoles
@@ -641,7 +716,14 @@ namespace WeltaRia
         Assessment,
         GuidedProductSelection,
         View,
-        MullType1
+        MullType1,
+        // Members the business logic names (appended).
+        AssessmentDefaults = 5,
+        None = 6,
+        NotApplicable = 7,
+        ProductSearchNomenclature = 8,
+        ProductSelectionNomenclature = 9,
+        historical = 10
     }
         
     public enum PKConversionErrorLevels
@@ -667,7 +749,10 @@ namespace WeltaRia
         QuestionGroup,
         AnswerRemoved, QuestionRemoved,
         Mull,
-        QuestionAdded
+        QuestionAdded,
+        // Members the business logic names (appended).
+        AnswerMissing = 11,
+        QuestionMissing = 12
     }
 
     public enum PKDataMethods
@@ -956,7 +1041,47 @@ namespace WeltaRia
         RepeaterQuestion = MultiChoiceText,
         BooleanQuestion = FreeText,
         estFreeNumeric = FreeNumeric,
-        estFreeString = FreeText
+        estFreeString = FreeText,
+        // Members the business logic names (appended).
+        Alphanumeric = 16,
+        Answer = 17,
+        AnswerList = 18,
+        Answered = 19,
+        Boolean = 20,
+        BooleanValue = 21,
+        Checkbox = 22,
+        Choice = 23,
+        Combo = 24,
+        ComboBox = 25,
+        Dimension = 26,
+        Float = 27,
+        FloatValue = 28,
+        FreeEntryNumeric = 29,
+        FreeForm = 30,
+        FreeNumericOrNull = 31,
+        InchesOrFractionOnly = 32,
+        InputFromList = 33,
+        MullIntUniqueSelectionCommonLogic = 34,
+        Multi = 35,
+        MultiChoice = 36,
+        MultiSelect = 37,
+        NumberFractional = 38,
+        OpenText = 39,
+        Pick = 40,
+        PickCheckBox = 41,
+        PickList = 42,
+        SelectOne = 43,
+        SelectOneOrNone = 44,
+        SetList = 45,
+        StringValue = 46,
+        Text = 47,
+        TextSelect = 48,
+        TypeAnswerDoubleInput = 49,
+        TypeAnswerIntegerInput = 50,
+        TypeAnswerList = 51,
+        TypeAnswerText = 52,
+        editablemenu = 53,
+        multichoicemenu = 54
     }
 
     public enum QuickCodeTypes
@@ -972,7 +1097,12 @@ namespace WeltaRia
         UnconfiguredQuickCode = Normal,
         Standard = Normal,
         FullyConfiguredQuickCode = FullyConfigured,
-        WindowSetStandard = FullyConfigured
+        WindowSetStandard = FullyConfigured,
+        // Members the business logic names (appended).
+        Standard2 = 4,
+        WindowGroup = 5,
+        WindowStandard = 6,
+        ProductTreeSelect = 7
     }
 
     public enum RatingComparisonType
@@ -1039,7 +1169,13 @@ namespace WeltaRia
         None = NotSet,
         SideBySide = OneWide,
         MatchProportions = MatchLowerUnit,
-        CustomAlignment = Custom
+        CustomAlignment = Custom,
+        // Members the business logic names (appended).
+        One_Wide = OneWide,
+        BottomCenter = 6,
+        Match = 7,
+        // 165's name for matching the lower unit (its stacking rules preselect Match for it).
+        Inline = MatchLowerUnit
     }
     
     public enum StandardSizeRecommendationAwardTypes
@@ -1057,7 +1193,10 @@ namespace WeltaRia
         WindowSetStandards = WindowBased,
         StandardSet = DimensionBased,
         Stack = DimensionBased,
-        GroupStandards = DimensionBased
+        GroupStandards = DimensionBased,
+        // Members the business logic names (appended).
+        WindowGroupStandard = 2,
+        windowset = 3
     }
 
     public enum StandardWindowLocations
@@ -1096,7 +1235,10 @@ namespace WeltaRia
         Insert = 16,
         Normal, None,
         SubUnit,
-        Unknown = NotSpecified
+        Unknown = NotSpecified,
+        // Members the business logic names (appended).
+        Fixed = 20,
+        NotSubUnit = 21
     }
 
     /// <summary>
@@ -1107,7 +1249,14 @@ namespace WeltaRia
         None = 0,
         Main = 1,
         Mulled = 2,
-        Unknown = None
+        Unknown = None,
+        // Members the business logic names (appended).
+        AssessmentOnly = 3,
+        OrderEntry = 4,
+        Stacked = 5,
+        StackedLevel = 6,
+        Unit = 7,
+        UnitLevel = 8
     }
 
     /// <summary>
@@ -1150,7 +1299,19 @@ namespace WeltaRia
         All,
         JamToJam,
         DimensionAngleSide,
-        DimensionAngleSideDefault
+        DimensionAngleSideDefault,
+        // Members the business logic names (appended).
+        ALLCalc = 19,
+        FrameNTipToRO = 20,
+        FrameToRO = 21,
+        NexCalc = 22,
+        Per40984 = 23,
+        RO = 24,
+        ROCalc = 25,
+        ROToFrame = 26,
+        ROToFrameNT = 27,
+        SDForm = 28,
+        SROForm = 29
     }
 
 

@@ -12,7 +12,10 @@ namespace WeltaRia
     {
         FirstMatchOnly = 0,
         Always = 1,
-        IfSpecificPreviousValueApplied = 2
+        IfSpecificPreviousValueApplied = 2,
+        // Members the business logic names (appended).
+        OnlyIfParentDid = 3,
+        OnlyOne = 4
     }
 
     public enum FENMEROImportValueTypes

@@ -121,7 +121,10 @@ namespace WeltaRia
         DimAttrPricing,
         dimattrpricing_tooltip,
         FormulaAttrValue,
-        FormulaGroupLimitationFoundValue
+        FormulaGroupLimitationFoundValue,
+        // Members the business logic names (appended).
+        BrandInfo = 100,
+        Description = 101
     } 
     #endregion
 }

@@ -26,7 +26,13 @@ namespace WeltaRia
         /// Edit
         /// </summary>
         Edit,
-        Quoting
+        Quoting,
+        // Members the business logic names (appended).
+        Child = 5,
+        ConfiguratorForAdd = 6,
+        ConfiguratorForEditNewLine = 7,
+        SpecialOrder = 8,
+        TouchQuote = 9
     }
     #endregion
 }

@@ -540,7 +540,7 @@ namespace WeltaRia.Data
 		/// updated, so callers see the counts afterwards. setPreferenceForStacking marks the
 		/// stacking case.
 		/// </summary>
-		void ApplyWindowAndGrillePreference(object windowOrWindowGroup, ref int WindowPrefsUsed, ref int GrillePrefsUsed, bool setPreferenceForStacking);
+		void ApplyWindowAndGrillePreference(object windowOrWindowGroup, ref int WindowPrefsUsed, ref int GrillePrefsUsed, bool setPreferenceForStacking = false);
 
         /// <summary>
         /// The overloads without ref counters skip reporting how many preferences were applied.

@@ -91,5 +91,17 @@ namespace WeltaRia.Data
 	/// series family image
 	/// </summary>
 	SeriesFamily,
+	    // Members the business logic names (appended).
+	    Branch = 7,
+	    BrandImage = 8,
+	    CatalogGroupingTreeNodeImage = 9,
+	    Category = 10,
+	    GlobalProductSeries = 11,
+	    Image = 12,
+	    ModelPart = 13,
+	    Nomenclature = 14,
+	    ProductImage = 15,
+	    Question = 16,
+	    WebToken = 17
 	}
 }

@@ -15,6 +15,10 @@ namespace WeltaRia.Data
 	[Obsolete] FavoriteProduct = 2,
 	
 	///<summary>Brand</summary>
-	Brand = 3
+	Brand = 3,
+	    // Members the business logic names (appended).
+	    Closed = 4,
+	    // 165's name for a tree node that is not a brand's.
+	    Normal = Tree
 	}
 }

@@ -37,7 +37,34 @@ namespace WeltaRia.Data
 
 	/// <summary>Series Family</summary>
 	SeriesFamily = 10,
-	WindowSet = Windowset
+	WindowSet = Windowset,
+	    // Members the business logic names (appended).
+	    CatalogGroupingTreeNode = 11,
+	    CatalogWindowSetTreeNode = 12,
+	    Category = 13,
+	    CategoryFolderNode = 14,
+	    ConUnitNode = 15,
+	    CustomCategory = 16,
+	    Favorites = 17,
+	    GpsSeriesFamily = 18,
+	    GroupNode = 19,
+	    GuidedProductSelectionGroupingTreeNode = 20,
+	    GuidedSelectionGroup = 21,
+	    HeaderGroup = 22,
+	    Hierarchy = 23,
+	    Nomenclature = 24,
+	    NomenclatureGroup = 25,
+	    PartNode = 26,
+	    ProductCategorySelectionTab = 27,
+	    ProductCategoryTreeNode = 28,
+	    ProductGroupingTreeNode = 29,
+	    ProductSelection = 30,
+	    ProductSeriesCategory = 31,
+	    RetailProductCategory = 32,
+	    RootGroup = 33,
+	    SeriesFamilyNode = 34,
+	    Solution = 35,
+	    VirtualRoot = 36
 	}
 
 }

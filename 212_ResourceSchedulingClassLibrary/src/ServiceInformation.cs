@@ -36,6 +36,8 @@ namespace ResourceSchedulingClassLibrary
     Completed,
     Cancelled,
     Confirmed,
+    // Named by 152's helpers (ZALDETIA.HelperClasses).
+    Active = 4
   }
 
   /// <summary>

@@ -30,10 +30,51 @@ namespace ZALDETIA.ApplicationPrefs
         public bool AutomatedPKManagementEnabled { get; set; }
         public int DaysToKeepPK { get; set; }
         public bool HideCustomerPricing { get; set; }
+        public bool HideDealerPricing { get; set; }
+        public bool HideManufacturerPricing { get; set; }
+        public bool HideListPrice { get; set; }
+        /// <summary>The resolution (pixels per inch) of the drawings made for the user; 72 as the drawing control's own default.</summary>
+        public int ImagePPI { get; set; } = 72;
+        /// <summary>Whether the configurator calculates design pressure ratings for the user (who also needs the right to).</summary>
+        public bool CalculateDPRatings { get; set; }
+        /// <summary>The fraction the user's inch measurements are rounded to; the configurator call's own default, 64ths.</summary>
+        public MeasurementTypesFractionTolerance FractionTolerancePref { get; set; } = MeasurementTypesFractionTolerance.SixtyFour;
         /// <summary>The units the user works in (the main program forces it from the configuration).</summary>
         public ManufacturerMeasurementTypes UserType { get; set; }
         /// <summary>The language of the user's screens; the invariant culture falls back on the system's.</summary>
         public System.Globalization.CultureInfo InterfaceCulture { get; set; } = System.Globalization.CultureInfo.InvariantCulture;
+        /// <summary>Keep the current (overridden) dealer price when a line is repriced.</summary>
+        public bool KeepCurrentPrice { get; set; }
+        /// <summary>Keep the current (overridden) customer price when a line is repriced.</summary>
+        public bool KeepCurrentCustomerPrice { get; set; }
+        /// <summary>Ask with the price override dialog instead of using the kept choices.</summary>
+        public bool ShowOverRidePriceOptions { get; set; }
+
+        /// <summary>One column of the quote search results as the user left it.</summary>
+        public class ColumnHeader
+        {
+            public string Text { get; set; }
+            public int Width { get; set; }
+            public int DisplayIndex { get; set; }
+        }
+
+        /// <summary>Where the quote search form was and how big (its restored bounds); empty until it is first closed.</summary>
+        public System.Drawing.Rectangle FormQuoteSearchCoordinates { get; set; }
+        public System.Windows.Forms.FormWindowState FormQuoteSearchWindowState { get; set; }
+        /// <summary>The header text of the column the quote search results are sorted by, and the order ("Ascending"/"Descending").</summary>
+        public string FormQuoteSearchSortedColumnName { get; set; } = string.Empty;
+        public string FormQuoteSearchSortedColumnOrder { get; set; } = string.Empty;
+        /// <summary>The quote search result columns in display order.</summary>
+        public System.Collections.Generic.List<ColumnHeader> QuoteSearchColumns { get; set; } = new System.Collections.Generic.List<ColumnHeader>();
+
+        /// <summary>The user's saved views of the project tree grid.</summary>
+        public ProjectTreeGridViewUserSettings ProjectTreeGridSettings { get; set; } = new ProjectTreeGridViewUserSettings();
+
+        /// <summary>The report options last chosen, per report (when the configuration saves them).</summary>
+        public ReportSettingsList SelectedReportSettings { get; set; } = new ReportSettingsList();
+
+        /// <summary>The user's standing answer to the vendor pricing reset question; none: ask each time.</summary>
+        public IndependentPricingOptions? ResetVendorPricingPref { get; set; }
 
         /// <summary>
         /// The folder of this machine's copy of the preferences (ending in a separator), set by the application object.
@@ -74,6 +115,35 @@ namespace ZALDETIA.ApplicationPrefs
             w.WriteElementString("AutomatedPKManagementEnabled", AutomatedPKManagementEnabled.ToString());
             w.WriteElementString("DaysToKeepPK", DaysToKeepPK.ToString(System.Globalization.CultureInfo.InvariantCulture));
             w.WriteElementString("HideCustomerPricing", HideCustomerPricing.ToString());
+            w.WriteElementString("HideDealerPricing", HideDealerPricing.ToString());
+            w.WriteElementString("HideManufacturerPricing", HideManufacturerPricing.ToString());
+            w.WriteElementString("HideListPrice", HideListPrice.ToString());
+            w.WriteElementString("ImagePPI", ImagePPI.ToString(System.Globalization.CultureInfo.InvariantCulture));
+            w.WriteElementString("CalculateDPRatings", CalculateDPRatings.ToString());
+            w.WriteElementString("FractionTolerancePref", ((int)FractionTolerancePref).ToString(System.Globalization.CultureInfo.InvariantCulture));
+            System.Drawing.Rectangle r = FormQuoteSearchCoordinates;
+            w.WriteElementString("FormQuoteSearchCoordinates", string.Join(",", r.X, r.Y, r.Width, r.Height));
+            w.WriteElementString("FormQuoteSearchWindowState", FormQuoteSearchWindowState.ToString());
+            w.WriteElementString("FormQuoteSearchSortedColumnName", FormQuoteSearchSortedColumnName ?? string.Empty);
+            w.WriteElementString("FormQuoteSearchSortedColumnOrder", FormQuoteSearchSortedColumnOrder ?? string.Empty);
+            w.WriteStartElement("QuoteSearchColumns");
+            foreach (ColumnHeader column in QuoteSearchColumns)
+            {
+                w.WriteStartElement("Column");
+                w.WriteAttributeString("Text", column.Text ?? string.Empty);
+                w.WriteAttributeString("Width", column.Width.ToString(System.Globalization.CultureInfo.InvariantCulture));
+                w.WriteAttributeString("DisplayIndex", column.DisplayIndex.ToString(System.Globalization.CultureInfo.InvariantCulture));
+                w.WriteEndElement();
+            }
+            w.WriteEndElement();
+            w.WriteStartElement("ProjectTreeGridSettings");
+            w.WriteRaw(ProjectTreeGridSettings.GetSerialization());
+            w.WriteEndElement();
+            if (ResetVendorPricingPref.HasValue)
+                w.WriteElementString("ResetVendorPricingPref", ((int)ResetVendorPricingPref.Value).ToString(System.Globalization.CultureInfo.InvariantCulture));
+            w.WriteStartElement("SelectedReportSettings");
+            w.WriteRaw(SelectedReportSettings.GetSerialization());
+            w.WriteEndElement();
             w.WriteEndElement();
             w.Flush();
             w.Close();
@@ -96,6 +166,36 @@ namespace ZALDETIA.ApplicationPrefs
                     case "AutomatedPKManagementEnabled": AutomatedPKManagementEnabled = bool.Parse(n.InnerText); break;
                     case "DaysToKeepPK": DaysToKeepPK = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
                     case "HideCustomerPricing": HideCustomerPricing = bool.Parse(n.InnerText); break;
+                    case "HideDealerPricing": HideDealerPricing = bool.Parse(n.InnerText); break;
+                    case "HideManufacturerPricing": HideManufacturerPricing = bool.Parse(n.InnerText); break;
+                    case "HideListPrice": HideListPrice = bool.Parse(n.InnerText); break;
+                    case "ImagePPI": ImagePPI = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
+                    case "CalculateDPRatings": CalculateDPRatings = bool.Parse(n.InnerText); break;
+                    case "FractionTolerancePref": FractionTolerancePref = (MeasurementTypesFractionTolerance)int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
+                    case "FormQuoteSearchCoordinates":
+                        string[] parts = n.InnerText.Split(',');
+                        if (parts.Length == 4)
+                            FormQuoteSearchCoordinates = new System.Drawing.Rectangle(int.Parse(parts[0], System.Globalization.CultureInfo.InvariantCulture), int.Parse(parts[1], System.Globalization.CultureInfo.InvariantCulture),
+                                int.Parse(parts[2], System.Globalization.CultureInfo.InvariantCulture), int.Parse(parts[3], System.Globalization.CultureInfo.InvariantCulture));
+                        break;
+                    case "FormQuoteSearchWindowState": FormQuoteSearchWindowState = (System.Windows.Forms.FormWindowState)Enum.Parse(typeof(System.Windows.Forms.FormWindowState), n.InnerText); break;
+                    case "FormQuoteSearchSortedColumnName": FormQuoteSearchSortedColumnName = n.InnerText; break;
+                    case "FormQuoteSearchSortedColumnOrder": FormQuoteSearchSortedColumnOrder = n.InnerText; break;
+                    case "QuoteSearchColumns":
+                        QuoteSearchColumns.Clear();
+                        foreach (XmlNode c in n.ChildNodes)
+                        {
+                            QuoteSearchColumns.Add(new ColumnHeader
+                            {
+                                Text = c.Attributes["Text"]?.Value,
+                                Width = int.Parse(c.Attributes["Width"].Value, System.Globalization.CultureInfo.InvariantCulture),
+                                DisplayIndex = int.Parse(c.Attributes["DisplayIndex"].Value, System.Globalization.CultureInfo.InvariantCulture)
+                            });
+                        }
+                        break;
+                    case "ProjectTreeGridSettings": if (n.FirstChild != null) ProjectTreeGridSettings.LoadSerialization(n.FirstChild); break;
+                    case "ResetVendorPricingPref": ResetVendorPricingPref = (IndependentPricingOptions)int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
+                    case "SelectedReportSettings": if (n.FirstChild != null) SelectedReportSettings.LoadSerialization(n.FirstChild); break;
                 }
             }
         }

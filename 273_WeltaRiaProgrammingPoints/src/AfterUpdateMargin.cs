@@ -11,7 +11,12 @@ namespace WeltaRia.ProgrammingPoints
     {
         Quote,
         LineItemMaster,
-        LineItem
+        LineItem,
+        ORDER_PRICING = 3,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        AfterUpdateMarginParametersTypesAlways = 4, AfterWndCalculation, Normal,
+        // Named by 123 baseShippingControl (the margin update around the shipping change).
+        BEFOR_UPDATES, AFTER_UPDATES
     }
 
     public class AfterUpdateMarginParameters : BaseLineItemProgrammingPointParams

@@ -11,7 +11,10 @@ namespace WeltaRia.ProgrammingPoints
     {
         Quote,
         LineItemMaster,
-        LineItem
+        LineItem,
+        ORDER_PRICING = 3,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        AfterWndCalculation = 4, BeforeUpdateMarginParametersTypesAlways, Normal
     }
 
     /// <summary>

@@ -18,6 +18,8 @@ namespace WeltaRia.ProgrammingPoints
         LocaleOutOfDate = 0x0010,
         DiscountEffectiveDateRangesChanged = 0x0020,
         LeadTimesOutOfDate = 0x0040,
-        TouchQuoteBuild = 0x0080
+        TouchQuoteBuild = 0x0080,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        IsDealerLine = 0x100, IsLeadTimePriceProjected = 0x200, IsLockedLine = 0x400, IsOOSLine = 0x800, IsOutOfDate = 0x1000, MIN_PKVERSION = 0x2000
     }
 }

@@ -11,6 +11,8 @@ namespace WeltaRia.ProgrammingPoints
         LinePastLRD = 0x00002,
         LineIsCanceled = 0x00004,
         LineIsLocked = 0x00008,
-        CustomLogicSkip = 0x00010
+        CustomLogicSkip = 0x00010,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        CustomSkipUpdateMessageGiven = 0x20
     }
 }

@@ -13,6 +13,8 @@ namespace WeltaRia.ProgrammingPoints
         LoadQuote = 5,
         UpdateDP = 6,
         LoadTouchQuoteForWindows = 7,
-        Unknown = 8
+        Unknown = 8,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        fromOrderFlow = 9
     }
 }

@@ -8,6 +8,8 @@ namespace WeltaRia.ProgrammingPoints
         Standard,
         ForServiceQuote,
         ForParentOfServiceQuote,
-        ForQuote = Standard
+        ForQuote = Standard,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        ClonedLineItem = 4
     }
 }

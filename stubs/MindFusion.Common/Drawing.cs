@@ -26,7 +26,7 @@ namespace MindFusion.Drawing
             }
         }
 
-        private static Color ParseColor(string text)
+        protected static Color ParseColor(string text)
         {
             return Color.FromArgb(int.Parse(text.TrimStart('#'), NumberStyles.HexNumber, CultureInfo.InvariantCulture));
         }
@@ -43,6 +43,8 @@ namespace MindFusion.Drawing
     public class SolidBrush : Brush
     {
         public SolidBrush(Color color) { Color = color; }
+        /// <summary>From a color's text form, "#AARRGGBB".</summary>
+        public SolidBrush(string color) { Color = ParseColor(color); }
         public Color Color { get; set; }
     }
 
@@ -58,5 +60,42 @@ namespace MindFusion.Drawing
         public Color StartColor { get; set; }
         public Color EndColor { get; set; }
         public float Angle { get; set; }
+    }
+
+    public class HatchBrush : Brush
+    {
+        public HatchBrush(System.Drawing.Drawing2D.HatchStyle hatchStyle, Color foreColor, Color backColor)
+        {
+            HatchStyle = hatchStyle;
+            ForeColor = foreColor;
+            BackColor = backColor;
+        }
+
+        public System.Drawing.Drawing2D.HatchStyle HatchStyle { get; set; }
+        public Color ForeColor { get; set; }
+        public Color BackColor { get; set; }
+    }
+
+    /// <summary>A pen: color, width and dash style; the text form is "brush-kind/#AARRGGBB/width/...".</summary>
+    public class Pen : GraphicObject
+    {
+        public Pen(Color color, float width)
+        {
+            Color = color;
+            Width = width;
+        }
+
+        public Pen(string text)
+        {
+            string[] parts = text.Split('/');
+            Color = parts.Length > 1 && parts[1].Length > 0 ? ParseColor(parts[1]) : Color.Black;
+            float width;
+            Width = parts.Length > 2 && float.TryParse(parts[2], NumberStyles.Float, CultureInfo.InvariantCulture, out width) ? width : 1;
+        }
+
+        public Color Color { get; set; }
+        public float Width { get; set; }
+        public System.Drawing.Drawing2D.DashStyle DashStyle { get; set; }
+        public float[] DashPattern { get; set; }
     }
 }

@@ -12,8 +12,8 @@ using MindFusion.Scheduling;
 namespace MindFusion.Scheduling.WinForms
 {
     public enum CalendarView { SingleMonth, MonthRange, Timetable }
-    public enum ThemeType { Vista, Blue, Silver }
-    public enum State { Disabled, Enabled }
+    public enum ThemeType { Vista, Blue, Silver, Custom, Office }
+    public enum State { Disabled, Enabled, Auto, No = Disabled }
     public enum GroupType { None, FilterByContacts, GroupByContacts }
     [Flags] public enum CustomDrawElements { None = 0, TimetableCell = 1 }
 
@@ -61,7 +61,9 @@ namespace MindFusion.Scheduling.WinForms
     public class Selection
     {
         public event EventHandler Changed;
+        public State Enabled { get; set; } = State.Enabled;
         public State AllowMultiple { get; set; } = State.Enabled;
+        public State Continuous { get; set; }
         public List<DateTime> Ranges { get; } = new List<DateTime>();
         public bool IsEmpty { get { return Ranges.Count == 0; } }
         public Contact Resource { get; private set; }
@@ -113,9 +115,11 @@ namespace MindFusion.Scheduling.WinForms
         public DateTime Date { get; set; } = DateTime.Today;
         public DateTime EndDate { get; set; } = DateTime.Today;
         public DateTimeFormatInfo DateTimeFormat { get; set; } = CultureInfo.CurrentCulture.DateTimeFormat;
+        public CultureInfo Culture { get; set; } = CultureInfo.CurrentCulture;
         public ThemeType Theme { get; set; }
         public Theme AppliedTheme { get; private set; }
         public bool ShowToolTips { get; set; }
+        public ToolTip ToolTip { get; } = new ToolTip();
         public CalendarView CurrentView { get; set; }
         public CustomDrawElements CustomDraw { get; set; }
         public bool AllowAutoScroll { get; set; } = true;
@@ -150,6 +154,12 @@ namespace MindFusion.Scheduling.WinForms
         public DateTime GetDateAt(Point point) { return DateTime.MinValue; }
         public Contact GetContactAt(Point point) { return null; }
         public Contact GetContactAt(int x, int y) { return GetContactAt(new Point(x, y)); }
+
+        /// <summary>The first day the view shows: the first of the month of Date in the month views.</summary>
+        public DateTime GetFirstDate()
+        {
+            return new DateTime(Date.Year, Date.Month, 1);
+        }
 
         public DateTime GetFirstVisibleDate()
         {

@@ -42,8 +42,48 @@ namespace TenTec.Windows.iGridLib
         public bool RowMode { get; set; }
         public iGSelectionMode SelectionMode { get; set; }
 
-        public void SetCurRow(int rowIndex) { m_iCurRow = rowIndex; }
-        public iGRow CurRow { get { return m_iCurRow < 0 || m_iCurRow >= Rows.Count ? null : Rows[m_iCurRow]; } }
+        private int m_iCurCol = -1;
+        public void SetCurRow(int rowIndex)
+        {
+            bool changed = m_iCurRow != rowIndex;
+            m_iCurRow = rowIndex;
+            if (changed) CurRowChanged?.Invoke(this, EventArgs.Empty);
+        }
+        public void SetCurCell(int rowIndex, int colIndex) { m_iCurCol = colIndex; SetCurRow(rowIndex); }
+        public void SetCurCell(int rowIndex, string colKey) { iGCol col = Cols[colKey]; SetCurCell(rowIndex, col == null ? -1 : col.Index); }
+        public iGCell CurCell { get { iGRow row = CurRow; return row == null || m_iCurCol < 0 || m_iCurCol >= Cols.Count ? null : row.Cells[m_iCurCol]; } set { if (value == null) SetCurCell(-1, -1); else SetCurCell(value.RowIndex, value.ColIndex); } }
+        public event EventHandler CurRowChanged;
+        public event iGCustomSortEventHandler CustomSort;
+        public iGRowPattern DefaultRow { get; } = new iGRowPattern();
+        public iGRowHeader RowHeader { get; } = new iGRowHeader();
+        public iGBorderStyle BorderStyle { get; set; }
+        public event iGBeforeCommitEditEventHandler BeforeCommitEdit;
+        /// <summary>The stand-in edits no cell in place: there is never an edit to commit or cancel.</summary>
+        public bool CommitEditCurCell() { return true; }
+        public void CancelEditCurCell() { }
+        public iGTreeLines TreeLines { get; } = new iGTreeLines();
+        public iGCol TreeCol { get; set; }
+        public bool AutoResizeCols { get; set; }
+        public iGAutoWidthColMode AutoWidthColMode { get; set; }
+        public iGPressedMouseMoveMode PressedMouseMoveMode { get; set; }
+        public Color SelCellsBackColorNoFocus { get; set; }
+        public Color SelCellsForeColorNoFocus { get; set; }
+        public bool SortByLevels { get; set; }
+        // It measures no text, so the columns keep their widths.
+        public void DoAutoResizeCols() { }
+        public iGRow CurRow { get { return m_iCurRow < 0 || m_iCurRow >= Rows.Count ? null : Rows[m_iCurRow]; } set { SetCurRow(value == null ? -1 : value.Index); } }
+        /// <summary>The text box the grid edits a cell's text in.</summary>
+        public TextBox TextBox { get; } = new TextBox();
+        public event iGRequestEditEventHandler RequestEdit;
+        public event iGTextBoxTextChangedEventHandler TextBoxTextChanged;
+        public event iGTextBoxFilterCharEventHandler TextBoxFilterChar;
+        public event iGRowHdrClickEventHandler RowHdrClick;
+        /// <summary>Clears the row or cell selection (the stand-in selects whole rows).</summary>
+        public void PerformAction(iGActions action)
+        {
+            foreach (iGRow row in Rows)
+                row.Selected = false;
+        }
         public Color BackColorEvenRows { get; set; }
         public Color BackColorOddRows { get; set; }
         public iGFrozenArea FrozenArea { get; } = new iGFrozenArea();
@@ -53,9 +93,21 @@ namespace TenTec.Windows.iGridLib
         public iGHeader Header { get; }
         public event iGAfterCommitEditEventHandler AfterCommitEdit;
         public event iGCellMouseEnterLeaveEventHandler CellMouseEnter;
+        public event iGCellMouseMoveEventHandler CellMouseMove;
         public event iGCellDoubleClickEventHandler CellDoubleClick;
         public event iGCellClickEventHandler CellClick;
         public event iGColOrderChangedEventHandler ColOrderChanged;
+        public event iGAfterRowStateChangedEventHandler AfterRowStateChanged;
+        public event iGStartDragCellEventHandler StartDragCell;
+        public event iGAfterAutoGroupRowCreatedEventHandler AfterAutoGroupRowCreated;
+        /// <summary>The text line under each row (one cell per row).</summary>
+        public iGRowTextCol RowTextCol { get; } = new iGRowTextCol();
+        /// <summary>Sorts the rows by the first column of SortObject, if any.</summary>
+        public void Sort()
+        {
+            if (SortObject.Count > 0)
+                Rows.SortBy(Cols[SortObject[0].ColIndex], SortObject[0].SortOrder);
+        }
 
         public bool ReadOnly { get; set; }
         public bool SingleClickEdit { get; set; }
@@ -109,6 +161,11 @@ namespace TenTec.Windows.iGridLib
         private readonly Dictionary<iGCol, iGCell> m_oCells = new Dictionary<iGCol, iGCell>();
         internal iGHeader(iGrid grid) { m_oGrid = grid; }
         public int Height { get; set; }
+        public bool Visible { get; set; } = true;
+        public bool AllowPress { get; set; } = true;
+        public iGHdrHotTrackFlags HotTrackFlags { get; set; }
+        public iGHdrAutoHeightFlags AutoHeightFlags { get; set; }
+        public void AutoHeight() { }
         public iGCell this[int rowIndex, int colIndex] { get { return GetCell(colIndex); } }
         public iGHeader Cells { get { return this; } }
         internal iGCell GetCell(int colIndex)
@@ -138,6 +195,18 @@ namespace TenTec.Windows.iGridLib
         public object DefaultCellValue { get; set; }
         public int Width { get; set; }
         public int MinWidth { get; set; }
+        public int MaxWidth { get; set; }
+        public void AutoWidth() { }
+        public bool ShowWhenGrouped { get; set; }
+        /// <summary>The column's cells, by row index.</summary>
+        public iGColCellCollection Cells { get { return new iGColCellCollection(this); } }
+        internal iGrid Grid { get; set; }
+        /// <summary>Sorts the grid's rows by this column's cell values.</summary>
+        public void DoDefaultSort(Keys modifierKeys, iGSortOrder order)
+        {
+            SortOrder = order;
+            if (Grid != null) Grid.Rows.SortBy(this, order);
+        }
     }
 
     public class iGColCollection : IEnumerable<iGCol>
@@ -149,6 +218,7 @@ namespace TenTec.Windows.iGridLib
         public int Count { get { return m_oCols.Count; } }
         public iGCol this[int index] { get { return m_oCols[index]; } }
         public iGCol this[string key] { get { return m_oCols.Find(c => c.Key == key); } }
+        public void AutoWidth() { foreach (iGCol col in m_oCols) col.AutoWidth(); }
 
         public iGCol Add(string key, string text, int width)
         {
@@ -159,13 +229,24 @@ namespace TenTec.Windows.iGridLib
 
         public iGCol Add(string key, string text)
         {
-            var col = new iGCol(key, text, m_oCols.Count);
+            var col = new iGCol(key, text, m_oCols.Count) { Grid = m_oGrid };
             m_oCols.Add(col);
             return col;
         }
 
         public bool KeyExists(string key) { return this[key] != null; }
         public iGCol Add() { return Add(null, null); }
+        public iGCol Add(string key, string text, iGColPattern pattern)
+        {
+            iGCol col = Add(key, text, pattern.Width);
+            col.CellStyle = pattern.CellStyle;
+            col.ColHdrStyle = pattern.ColHdrStyle;
+            return col;
+        }
+        public void AddRange(int count)
+        {
+            for (int i = 0; i < count; i++) Add();
+        }
         public void AddRange(iGColPattern[] patterns)
         {
             foreach (iGColPattern p in patterns)
@@ -217,6 +298,25 @@ namespace TenTec.Windows.iGridLib
         public iGCell RowTextCell { get; }
         public iGCellStyle CellStyle { get; set; } = new iGCellStyle();
         public int Height { get; set; }
+        public bool Visible { get; set; } = true;
+        public iGTreeButtonState TreeButton { get; set; }
+        public void AutoHeight() { }
+        private iGRowPattern m_oPattern;
+        /// <summary>Setting a pattern gives the row the pattern's style, height, level and tree button.</summary>
+        public iGRowPattern Pattern
+        {
+            get { return m_oPattern; }
+            set
+            {
+                m_oPattern = value;
+                if (value == null) return;
+                CellStyle = value.CellStyle;
+                Height = value.Height;
+                Level = value.Level;
+                TreeButton = value.TreeButton;
+                if (value.Key != null) Key = value.Key;
+            }
+        }
 
         public bool Selected
         {
@@ -248,6 +348,7 @@ namespace TenTec.Windows.iGridLib
 
         public iGCell this[int colIndex] { get { return m_oRow.GetCell(m_oRow.Grid.Cols[colIndex]); } }
         public iGCell this[string colKey] { get { return m_oRow.GetCell(m_oRow.Grid.Cols[colKey]); } }
+        public int Count { get { return m_oRow.Grid.Cols.Count; } }
         public IEnumerator<iGCell> GetEnumerator() { foreach (iGCol col in m_oRow.Grid.Cols) yield return m_oRow.GetCell(col); }
         IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }
@@ -264,6 +365,25 @@ namespace TenTec.Windows.iGridLib
         public iGRow this[string key] { get { return m_oRows.Find(r => r.Key == key); } }
         public bool KeyExists(string key) { return this[key] != null; }
         public iGRow Add() { return Insert(m_oRows.Count); }
+        public iGRow Add(iGRowPattern pattern) { return Insert(m_oRows.Count, pattern); }
+        public iGRow Insert(int index, iGRowPattern pattern)
+        {
+            iGRow row = Insert(index);
+            row.Pattern = pattern;
+            return row;
+        }
+        internal void SortBy(iGCol col, iGSortOrder order)
+        {
+            var sorted = new List<iGRow>(m_oRows);
+            sorted.Sort((a, b) =>
+            {
+                int r = Comparer.Default.Compare(a.Cells[col.Index].Value, b.Cells[col.Index].Value);
+                return order == iGSortOrder.Descending ? -r : r;
+            });
+            m_oRows.Clear();
+            m_oRows.AddRange(sorted);
+            Renumber(0);
+        }
         public void RemoveRange(int index, int count)
         {
             for (int i = 0; i < count; i++) RemoveAt(index);
@@ -307,12 +427,15 @@ namespace TenTec.Windows.iGridLib
         IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }
 
-    public class iGCellCollection
+    public class iGCellCollection : IEnumerable<iGCell>
     {
         private readonly iGrid m_oGrid;
         internal iGCellCollection(iGrid grid) { m_oGrid = grid; }
 
         public iGCell this[int rowIndex, int colIndex] { get { return m_oGrid.Rows[rowIndex].Cells[colIndex]; } }
+        public iGCell this[int rowIndex, string colKey] { get { return m_oGrid.Rows[rowIndex].Cells[colKey]; } }
+        public IEnumerator<iGCell> GetEnumerator() { foreach (iGRow row in m_oGrid.Rows) foreach (iGCell cell in row.Cells) yield return cell; }
+        System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }
 
     public class iGCell
@@ -321,6 +444,9 @@ namespace TenTec.Windows.iGridLib
         internal iGCell(iGRow row, iGCol col) { Row = row; m_oCol = col; }
 
         public iGRow Row { get; }
+        public int RowIndex { get { return Row == null ? -1 : Row.Index; } }
+        public bool Selected { get { return Row != null && Row.Selected; } set { if (Row != null) Row.Selected = value; } }
+        public iGCellTypeFlags TypeFlags { get; set; }
         public int ColIndex { get { return m_oCol == null ? -1 : m_oCol.Index; } }
         public string ColKey { get { return m_oCol == null ? null : m_oCol.Key; } }
         public object Value { get; set; }
@@ -334,6 +460,10 @@ namespace TenTec.Windows.iGridLib
         public iGBool ReadOnly { get; set; }
         public iGBool Enabled { get; set; }
         public iGCellStyle Style { get; set; }
+        /// <summary>The list the cell drops down (an iGDropDownList or an IiGDropDownControl).</summary>
+        public object DropDownControl { get; set; }
+        public Type ValueType { get; set; }
+        public iGBool SingleClickEdit { get; set; }
 
         public string Text
         {
@@ -356,6 +486,25 @@ namespace TenTec.Windows.iGridLib
         public int ColIndex { get; }
         public iGSortOrder SortOrder { get; set; }
         public iGSortType SortType { get; set; }
+    }
+
+    public class iGRowTextCol
+    {
+        public iGRowTextColCells Cells { get; } = new iGRowTextColCells();
+    }
+
+    public class iGRowTextColCells
+    {
+        private readonly Dictionary<int, iGCell> m_oCells = new Dictionary<int, iGCell>();
+        public iGCell this[int rowIndex]
+        {
+            get
+            {
+                iGCell cell;
+                if (!m_oCells.TryGetValue(rowIndex, out cell)) m_oCells[rowIndex] = cell = new iGCell(null, null);
+                return cell;
+            }
+        }
     }
 
     public class iGSortObject
@@ -381,5 +530,12 @@ namespace TenTec.Windows.iGridLib
         public bool Contains(int colIndex) { return IndexOf(colIndex) >= 0; }
         public int IndexOf(int colIndex) { return m_oItems.FindIndex(i => i.ColIndex == colIndex); }
         public void Clear() { m_oItems.Clear(); }
+    }
+    public class iGColCellCollection
+    {
+        private readonly iGCol m_oCol;
+        internal iGColCellCollection(iGCol col) { m_oCol = col; }
+        public iGCell this[int rowIndex] { get { return m_oCol.Grid.Rows[rowIndex].Cells[m_oCol.Index]; } }
+        public int Count { get { return m_oCol.Grid.Rows.Count; } }
     }
 }

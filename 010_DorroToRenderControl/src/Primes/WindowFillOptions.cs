@@ -5,6 +5,8 @@ namespace DorroTo.RenderControl.Primes {
     public enum WindowFillOptions {
         LinearGradient,
         DoubleLinearGradient,
-        None
+        None,
+        DefaultColors,
+        Solid
     }
 }

@@ -1,6 +1,7 @@
 using ZALDETIA.IDataAccess;
 using ZALDETIA.RemoteDataAccess;
 using ZALDETIA.User;
+using ZALDETIA.AutoloaderLib.Shared;
 using CommonLibraryResources;
 
 using System;

@@ -16,7 +16,6 @@ using ZALDETIA.CallOldParadigm;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia;
-using WeltaRia.QuaneZoResources;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.PriceMods;
 using ZALDETIA.HelperClasses;

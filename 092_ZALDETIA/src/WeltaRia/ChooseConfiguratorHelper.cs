@@ -52,14 +52,14 @@ namespace WeltaRia
                 // "HideXType3".
                 if (!this.m_oAppObject.User.ValidateSecurity("Hide" + oCS.AssemblyName.Replace(".dll", "").Trim() + "Type" + oCS.ConfiguratorType.ToString()))
                 {
-                    if ((ConfiguratorTypes)oCS.ConfiguratorType != ConfiguratorTypes.CustomLine || this.m_oAppObject.User.ValidateSecurity("CustomLineItem"))
+                    if ((ConfiguratorTypes)oCS.ConfiguratorType != ConfiguratorTypes.CustomLineItem || this.m_oAppObject.User.ValidateSecurity("CustomLineItem"))
                     {
                         // Gift card and credit card configurators are never offered here.
                         if ((ConfiguratorTypes)oCS.ConfiguratorType != ConfiguratorTypes.GiftCardItems && (ConfiguratorTypes)oCS.ConfiguratorType != ConfiguratorTypes.CreditCardItems)
                         {
                             // Service item configurators are shown only on a non-measurement
                             // service child quote.
-                            if ((ConfiguratorTypes)oCS.ConfiguratorType != ConfiguratorTypes.ServiceItems || (this.m_oQuote != null && this.m_oQuote.ChildType == ChildQuoteTypes.ServiceQuote && this.m_oQuote.ServiceType != ServiceTypes.Measurement))
+                            if ((ConfiguratorTypes)oCS.ConfiguratorType != ConfiguratorTypes.ServiceOrder || (this.m_oQuote != null && this.m_oQuote.ChildType == ChildQuoteTypes.ServiceOrder && this.m_oQuote.ServiceType != ServiceTypes.Measurement))
                             {
                                 // With no programming points, nothing is filtered out at this
                                 // step.
@@ -115,7 +115,7 @@ namespace WeltaRia
                                                 ConfiguratorChoice oChoice = new ConfiguratorChoice(oBrand.DisplayName);
                                                 oChoice.ConfiguratorID = oCS.ConfiguratorID;
                                                 oChoice.BrandID = oBrand.BrandID;
-                                                oChoice.ClassToLoad = ConfiguratorClasses.ClassicConfigurator;
+                                                oChoice.ClassToLoad = ConfiguratorClasses.Primary;
                                                 if (oBrand.BrandID == -1 && m_bHasLocalization)
                                                 {
                                                     oChoice.DisplayName = CallParadigmResources.Strings.WindowAndDoor;
@@ -132,7 +132,7 @@ namespace WeltaRia
                                             // brand; real brands and the -1 default use other
                                             // values.
                                             oChoice2.BrandID = 0;
-                                            oChoice2.ClassToLoad = ConfiguratorClasses.TouchMeasurement;
+                                            oChoice2.ClassToLoad = ConfiguratorClasses.Secondary;
                                             oConfigList.Add(oChoice2);
                                         }
 
@@ -141,31 +141,31 @@ namespace WeltaRia
                                             ConfiguratorChoice oChoice3 = new ConfiguratorChoice(string.Format(CallParadigmResources.Strings.StockUnits, this.m_oAppObject.AppConfig.SystemNameStockUnit.ToTitleCase()));
                                             oChoice3.ConfiguratorID = oCS.ConfiguratorID;
                                             oChoice3.BrandID = 0;
-                                            oChoice3.ClassToLoad = ConfiguratorClasses.ClassicConfigurator;
-                                            oChoice3.OCT = OtherConfigurationTechnologies.StockUnitItem;
+                                            oChoice3.ClassToLoad = ConfiguratorClasses.Primary;
+                                            oChoice3.OCT = OtherConfigurationTechnologies.StockUnit;
                                             oConfigList.Add(oChoice3);
                                         }
                                     }
-                                    else if (this.m_oAppObject.User.Manufacturer || bQuoteView || (this.m_oQuote != null && !this.m_oQuote.WasBooked && !this.m_oQuote.StartedAsPO) || ((ConfiguratorTypes)oCS.ConfiguratorType != ConfiguratorTypes.ManualLine && (ConfiguratorTypes)oCS.ConfiguratorType != ConfiguratorTypes.TLC_Measurement_Data_Input))
+                                    else if (this.m_oAppObject.User.Manufacturer || bQuoteView || (this.m_oQuote != null && !this.m_oQuote.WasBooked && !this.m_oQuote.StartedAsPO) || ((ConfiguratorTypes)oCS.ConfiguratorType != ConfiguratorTypes.ManualLineType && (ConfiguratorTypes)oCS.ConfiguratorType != ConfiguratorTypes.TLC_Measurement_Data_Input))
                                     {
                                         ConfiguratorChoice oChoice4 = new ConfiguratorChoice(oCS.ConfiguratorName);
                                         oChoice4.ConfiguratorID = oCS.ConfiguratorID;
                                         oChoice4.BrandID = 0;
-                                        oChoice4.ClassToLoad = ConfiguratorClasses.ClassicConfigurator;
+                                        oChoice4.ClassToLoad = ConfiguratorClasses.Primary;
                                         if (this.m_bHasLocalization)
                                         {
                                             switch ((ConfiguratorTypes)oCS.ConfiguratorType)
                                             {
-                                                case ConfiguratorTypes.ManualLine:
+                                                case ConfiguratorTypes.ManualLineType:
                                                     oChoice4.DisplayName = CallParadigmResources.Strings.ManualLine;
                                                     break;
-                                                case ConfiguratorTypes.CustomLine:
+                                                case ConfiguratorTypes.CustomLineItem:
                                                     oChoice4.DisplayName = CallParadigmResources.Strings.CustomLineItem;
                                                     break;
                                                 case ConfiguratorTypes.Part:
                                                     oChoice4.DisplayName = CallParadigmResources.Strings.Part;
                                                     break;
-                                                case ConfiguratorTypes.Mull:
+                                                case ConfiguratorTypes.NonConfigPart:
                                                     oChoice4.DisplayName = CallParadigmResources.Strings.NonConfigParts;
                                                     break;
                                             }

@@ -11,6 +11,12 @@ namespace ZALDETIA.CommonLibrary.Brands
 
         public CPBrandList(int capacity) : base(capacity) { }
 
+        /// <summary>Orders the brands by the name they are shown under.</summary>
+        public void SortByDisplayName()
+        {
+            Sort((a, b) => string.Compare(a.DisplayName, b.DisplayName, System.StringComparison.CurrentCultureIgnoreCase));
+        }
+
         public bool ContainsBrand(int brandID)
         {
             return Exists(brand => brand.BrandID == brandID);

@@ -38,6 +38,15 @@ namespace ZALDETIA.CommonLibrary.Brands
         ShowOnlyAssociatedBrands = 13,
         ShowItemsWithNoBrands_RestrictedToAssociatedBrands = 14,
         NotRestricted = None,
+        BrandFilterType_FilterClientsByAssociatedBrands = 15,
+        BrandFilterType_FilterClientsByDefaultBrand = 16,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        Allowed = 17,
+        // Named by 214's brand filtering screens and 029's BrandAssociations.
+        ClientAssigned = 18,
+        ClientAssociated = 19,
+        ALL_ASSOCIATED_BRANDS = 20,
+        ADMIN_FILTERED_BRANDS = 21
     }
 
     /// <summary>

@@ -3,7 +3,9 @@ namespace ZALDETIA.CommonLibrary.CentralizedProductFiltering
     public enum CentralizedProductFilterRulesSearchType
     {
         Clients,
-        ClientGrouping
+        ClientGrouping,
+        ClientOnly = Clients,
+        AllClients = ClientGrouping
     }
 
     /// <summary>

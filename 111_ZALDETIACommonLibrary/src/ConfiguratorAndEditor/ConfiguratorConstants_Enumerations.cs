@@ -23,6 +23,8 @@ namespace ZALDETIA.CommonLibrary.ConfiguratorAndEditor
         Error = 0,
         Warning = 1,
         FatalError = 2,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        Serious = 3
     }
 
 }

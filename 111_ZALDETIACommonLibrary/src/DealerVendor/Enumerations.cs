@@ -17,6 +17,14 @@ namespace ZALDETIA.CommonLibrary.DealerVendor
         FENMERO = 0,
         Other = 1,
         Remote = 2,
-        TwoStepDealer = 3
+        TwoStepDealer = 3,
+        Integrated = Remote,
+        None = 4,
+        CachingOnly = 5,
+        Own = 6,
+        Parameters = 7,
+        Service = 8,
+        Vendor = 9,
+        WorkTalk = 10
     }
 }

@@ -107,6 +107,29 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
                 PKCacheWindowsHit = PKCacheWindowHit, PKCacheWindowsMiss = PKCacheWindowMiss, PKCacheGrillesHit = PKCacheGrilleAppHit, PKCacheGrillesMiss = PKCacheGrilleAppMiss,
                 ROOM_DEFAULT_UPDATE = PreferencesUsed,
                 GlobalChangePromptRead = GlobalChangesFindAndReplaceUsed, GlobalChangeQuick = GlobalChangesUsed
-                /* DataSchema End */
+                /* DataSchema End */,
+	    // Members the business logic names (appended).
+	    ConfigureFinish = 10040,
+	    ConfigureFinishAndCopy = 10041,
+	    ConfigureFinishAndNew = 10042,
+	    GPSUseVIMProductionSelection = 10043,
+	    GuidedProductSelectionFindMenu = 10044,
+	    IgnorePreviousLineChanges = 10045,
+	    MyFavoritesUse = 10046,
+	    ProductSelectionQuickCode = 10047,
+	    UsePreviousLineChanges = 10048,
+	    UsedStandardSizeRecommendationCB = 10049,
+	    WindowSizeCB = 10050,
+	    ApplyingSpecificationChangesToOtherLines = 10051,
+	    CancelingApplySpecificationChangesToOtherLines = 10052,
+                PrintReport = QuoteReportPrinted,
+                ViewReport = QuoteReportViewed,
+                ExportReport = QuoteReportExported,
+                FaxReport = QuoteReportFaxed,
+                PrintPages = QuoteReportPagesPrinted,
+                PrintOrExportWithReportOption = QuoteReportOptionSelected,
+                EmailReportMicrosoftOutlook = QuoteReportEmailed,
+                RunReport = 10053,
+                Add = 10054
 	}
 }

@@ -41,6 +41,12 @@ namespace ZALDETIA.CommonLibrary.ProductGroups
 		Hide = RemovedByCentralizedProductRules,
 		ALLOWED = RemovedByCentralizedProductRules,
 		TreatAsCentralizedProductFilterSpecific = RemovedByCentralizedProductRules,
-		InactiveUntilDate = FilteredBecauseOfProductGroupDates
+		InactiveUntilDate = FilteredBecauseOfProductGroupDates,
+	    // Members the business logic names (appended).
+	    Dynamic = 10,
+	    FamilyFilter = 11,
+	    WindowsetFilter = 12,
+	    // 165's product tree never shows a window set marked so.
+	    Invisible = 13
 	}
 }

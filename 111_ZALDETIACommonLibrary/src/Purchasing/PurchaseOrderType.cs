@@ -8,6 +8,7 @@ namespace ZALDETIA.CommonLibrary.Purchasing
 		Any,
 		Stock,
 		SpecialOrder,
-		Mixed
+		Mixed,
+		Special = SpecialOrder
 	}
 }

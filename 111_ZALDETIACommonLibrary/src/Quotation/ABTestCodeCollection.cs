@@ -60,6 +60,12 @@ namespace ZALDETIA.CommonLibrary.ABTesting
                 AddTestCode(code);
         }
 
+        /// <summary>Adds the codes of a binary form (GetBinarySerialization); a code already here is replaced.</summary>
+        public void Merge(byte[] serializedCodes)
+        {
+            Merge(new ABTestCodeCollection(new SerializationReader(serializedCodes)));
+        }
+
         /// <summary>
         /// A code already in the collection is replaced.
         /// </summary>
@@ -133,6 +139,13 @@ namespace ZALDETIA.CommonLibrary.ABTesting
                 AddTestCode(child.Attributes["Code"].Value, child.Attributes["ActionCode"].Value,
                     (ABTestGroup)int.Parse(child.Attributes["Group"].Value),
                     (ABTestGroupReason)int.Parse(child.Attributes["Reason"].Value));
+        }
+
+        public byte[] GetBinarySerialization()
+        {
+            SerializationWriter writer = new SerializationWriter();
+            GetBinarySerialization(writer);
+            return writer.ToArray();
         }
 
         public void GetBinarySerialization(SerializationWriter writer)

@@ -5,6 +5,12 @@ namespace ZALDETIA.CommonLibrary.Quotation
     {
         Never = 0,
         OrderedVendorQuotesOnly = 1,
-        Always = 2
+        Always = 2,
+        Disabled = Never,
+        EnabledStyleCodeAndLine = 3,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        OnWithVendorParts = 4,
+        // Named by 078 (CenterpointQuoteControls).
+        AllowAllVendorChanges = 5
     }
 }

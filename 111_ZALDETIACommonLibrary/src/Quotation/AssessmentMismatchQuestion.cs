@@ -35,7 +35,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
             /// <summary>
             /// Something entirely unknown or unspecified.
             /// </summary>
-            Other
+            Other,
+            // Members the business logic names (appended).
+            AssessmentLineAssociationMismatch = 4,
+            AssessmentLineConfigurationMismatch = 5,
+            AssessmentLineDimensionMismatch = 6
         }
 
         /// <summary>

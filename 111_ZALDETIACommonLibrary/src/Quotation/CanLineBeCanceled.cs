@@ -10,6 +10,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		CanBeCanceled,
 		AlreadyCanceled,
 		AlreadyDeleted,
-		CannotBeUnCanceled
+		CannotBeUnCanceled,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		CanBeUncanceled = 5
 	}
 }

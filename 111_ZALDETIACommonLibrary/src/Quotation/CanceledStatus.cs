@@ -13,5 +13,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		IsActive = False,
 		Yes = True,
 		Uncancel = False,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		CanceledByUser = 2
 	}
 }

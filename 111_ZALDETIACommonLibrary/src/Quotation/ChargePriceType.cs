@@ -4,6 +4,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
     public enum ChargePriceType
     {
         flat = 0,
-        pct = 1
+        pct = 1,
+        Percent = pct,
+        Price = flat,
+        // Named by 078 (CenterpointQuoteControls).
+        FlatFee = flat
     }
 }

@@ -17,5 +17,14 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Revision,
 		EngineerSpec,
 		Option = TemplateOption,
+		ServiceCallQuote = 11,
+		WorkOrderQuote = 12,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		ChildQuote = 13, Repricing,
+		// Named by 078 (CenterpointQuoteControls).
+		Inventory = 15, VirtualModel,
+	    // Members the business logic names (appended).
+	    FieldData = 17,
+	    ShippingRevision = 18
 	}
 }

@@ -4,6 +4,8 @@ namespace ZALDETIA.CommonLibrary
     public enum ConfigurationStatus
     {
         None = 0,
-        Opened
+        Opened,
+        // Members the business logic names (appended).
+        CompletedNormally = 2
     }
 }

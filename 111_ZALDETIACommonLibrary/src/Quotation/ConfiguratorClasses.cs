@@ -4,6 +4,9 @@ namespace ZALDETIA.CommonLibrary
     public enum ConfiguratorClasses
     {
         Primary = 0,
-        Main = Primary
+        Main = Primary,
+        // The configurator's second class (ConfiguratorStruct.SecondaryClassName), as the configurator call loads it.
+        Secondary = 1,
+        LocalConfigurator = 2
     }
 }

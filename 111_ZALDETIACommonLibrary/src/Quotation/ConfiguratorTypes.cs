@@ -87,6 +87,39 @@ namespace ZALDETIA.CommonLibrary
         ConfiguratorVersion1And2 = WindowAndDoor,
         ConfiguratorTypeWindow = WindowAndDoor,
         Value_Add = ValueAdd,
-        ParadigmConfigurator = WindowAndDoor
+        ParadigmConfigurator = WindowAndDoor,
+        Service = ServiceOrder,
+        // Members the business logic names (appended).
+        Configurator = 69,
+        CrossLine = 70,
+        MultiUnitConfigurator = 71,
+        ProductSelection = 72,
+        Secondary = 73,
+        SwitchLaunch = 74,
+        TK = 75,
+        UnitConfigurator = 76,
+        Unspecified = 77,
+        ValueAddition = 78,
+        Wall_Unit = 79,
+        WindowConfigurator = 80,
+        REF = 81,
+        // Types the configurator call (092) names: its configurator choice, line and costing checks and the configurator classes it loads without an application domain.
+        TLC_Measurement_Data_Input = 82, GiftCardItems, CreditCardItems, CustomerAssessment, SERIES, PrefinishingConfiguration, Entourage, IntelliQuote, BOM, PDF, IntelliSpec, BaseProduct, Payload, Generic, clsConcordia, clsSlidingQP3, clsSlidingTP3, clsSplinedQP, clsSplinedTim, clsSlidingSp3NW, clsGullwingWin, clsPatioDoors, clsGeneric, clsPatio, clsOriaBO, clsOriaHSP, clsOriaFix, clsWallPanel,
+        // The Configurators table's cancellation fee type (10) by the name the helper classes (152) give it.
+        CancelFee = 10,
+        WpfSalesDoc = 200, // (explicit: the members above are numbered by hand)
+        CenterPoint = 111,
+        CenterpointReports = 112,
+        Quantum = 113,
+        RetailConfigurator = 114,
+        eValueAddCalculator = 115,
+        ctNull = 116,
+        StgArray = 117,
+        Assessment = 118,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        Branch = 119, Cabinetry, Custom, CustomAccessory, CustomConfigurator, FixedEscutcheonWithStackExhaust, FlatMaterial, Group, ISTModelConfigurator, InductionUnit, ManualInvoiceLine, ManufacturerSpecial, NewModel, Note, PackageOption, PartNumberConfigurator, PenthouseCurb, QuickPick, QuickPickSearchPrice, Screen, ServiceConfigurator, ServicePackageHeader, ServiceRepair, Services, Template, Track, User, ValueCode,
+        Wireless = 201,
+        // Named by 078 (CenterpointQuoteControls).
+        ProductKnowledge = 202, Ips, FrameWorkLine, Discounted, CategoryMarkup
     }
 }

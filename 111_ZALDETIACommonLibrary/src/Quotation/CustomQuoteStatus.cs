@@ -15,6 +15,16 @@ namespace ZALDETIA.CommonLibrary.Quotation
         Booked,
         AwaitingFulfillment,
         None = 0,
-        NoStatus = None
+        NoStatus = None,
+        // Members the business logic names (appended).
+        ApprovedOrder = 10,
+        AwaitingApproval = 11,
+        AwaitingDeposit = 12,
+        Locked = 13,
+        OrderHold = 14,
+        PendingApproval = 15,
+        SendToJDE = 16,
+        Signed = 17,
+        Unsigned = 18
     }
 }

@@ -9,6 +9,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         Manual,
         SystemAndManual,
         FreightPerPound,
-        Other
+        Other,
+        // Named by 078 (CenterpointQuoteControls).
+        VendorSetupCharge = 5, LocalDBSetupCharge, Value, Percentage, ManualSetupCharge = Manual
     }
 }

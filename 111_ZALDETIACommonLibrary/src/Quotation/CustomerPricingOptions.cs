@@ -8,6 +8,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
     {
         Standard = 0,
         IgnoreProfiles = 1,
-        MarkupPctSetByConfigurator = 2, Default = Standard
+        MarkupPctSetByConfigurator = 2, Default = Standard,
+        // Named by 078 (CenterpointQuoteControls).
+        UsePricingOptions = Standard, IgnorePricingOptions = IgnoreProfiles
     }
 }

@@ -9,6 +9,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Requested,
 		Approved,
 		Denied,
-		Complete
+		Complete,
+		Applicable = 5,
+		NonApplicable = 6
 	}
 }

@@ -77,5 +77,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         VerificationComplete = 122,
         VerificationUpdateBom = 123,
         zaldetiaOrderPad_WorkFlow_Cancelled = 124,
+        Printed = Print,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        WorkflowTaskSet = 125, WorkflowUpdate
 	}
 }

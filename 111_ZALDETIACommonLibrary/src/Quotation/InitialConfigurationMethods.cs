@@ -4,5 +4,12 @@ namespace ZALDETIA.CommonLibrary.Quotation
     public enum InitialConfigurationMethods
     {
         Unknown = 0,
+        // Members the business logic names (appended).
+        BuildMoreFromConfigurator = 1,
+        GuidedANCProductSelection = 2,
+        None = 3,
+        PickedNomenclature = 4,
+        QuestionSelections = 5,
+        Unspecified = 6
     }
 }

@@ -12,6 +12,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		NotSet,
 		Subcontract,
 		Service,
-		Both
+		Both,
+		Part,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		Installation = 9
 	}
 }

@@ -3,6 +3,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	public enum LineItemSourceType
 	{
 		LineItem,
-		SetupCharge
+		SetupCharge,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		InventoryParts = 2, ProjectStock
 	}
 }

@@ -18,6 +18,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         DIRTY_EDIT_REMOTE = UploadToCache,
 		SaveOnLocalServer = QuoteHeader + 1,
 		ForceDirtyBit = SaveOnLocalServer + 1, ContentDirty = UploadToServer,
-        LocalLinePrice = UploadToCache, NoBitSet = None, Child = JustUploadChildQuoteFlag
+        LocalLinePrice = UploadToCache, NoBitSet = None, Child = JustUploadChildQuoteFlag,
+		Clean_ClientAndServer = 9,
+		Clean_ClientOnly = 10
 	} 
 }

@@ -17,6 +17,14 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		None = Neither,
 		MarkupPercent = 5,
 		CPC = 6,
-		NotSet = 7, NotApplicable = Neither
+		NotSet = 7, NotApplicable = Neither,
+		Cost = 8,
+		List = 9,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		Installed = 10, MarginSpecific, MarkupSpecific, SupplyOnly,
+		// Named by 078 (CenterpointQuoteControls).
+		DML_MARKUP_DEALER = Markup, DML_MARKUP_DISCOUNT = Discount,
+		// Named by 029's pricing profile grid (its gross margin comes from the markup percent).
+		DEFAULT = 14
 	}
 }

@@ -7,6 +7,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	{
         Normal,
         ReadOnly,
-        Certification
+        Certification,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        LockFailed = 3, ReadOnly_ProactiveRecertification
 	}
 }

@@ -7,6 +7,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
         LongEmail,
         FaxLongForm,
         FaxShortForm,
-        EDI
+        EDI,
+        Both = 6,
+        Email = 7,
+        Fax = 8
 	}
 }

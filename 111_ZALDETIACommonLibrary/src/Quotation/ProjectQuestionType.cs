@@ -17,6 +17,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
         /// <summary>Indicates the question is notes</summary>
         Notes,
         DropDownList = ComboBox,
-        TextBox = FreeText
+        TextBox = FreeText,
+        Choice = ComboBox,
+        Date = DatePicker,
+        Note = Notes,
+        Text = FreeText
     }
 }

@@ -6,5 +6,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		OutBox,
 		InBox,
 		Server = 3,
+		Undefined = 4
 	}
 }

@@ -9,6 +9,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
         TwoStep,
         Unknown,
         OneStep, Advanced,
-        ChildByDesigner
+        ChildByDesigner,
+        Contractor,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        CustomerQuote = 7, Project, SimplifiedNegotiation, Traditional,
+        // Named by 078 (CenterpointQuoteControls).
+        DealerQuote = 11
     }
 }

@@ -7,5 +7,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		InProgress,
 		Complete,
 		Verified = Complete,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		Unverified = 4
 	}
 }

@@ -17,6 +17,17 @@ namespace ZALDETIA.CommonLibrary
         }
 
         /// <summary>
+        /// A new workflow record for the quote, as the given user context starts it.
+        /// </summary>
+        public QuoteWFInfo(Quotation.clsQuotation quote, UserContexts userContext) : this()
+        {
+            QuoteID = quote.QuotationID;
+            QuoteNumber = quote.QuoteNumber;
+            Client = quote.ClientID;
+            UserContext = userContext;
+        }
+
+        /// <summary>
         /// 0 while the quote has no workflow; the quote writes this object only when it is above 0.
         /// </summary>
         public int WorkflowID { get; set; }
@@ -24,6 +35,54 @@ namespace ZALDETIA.CommonLibrary
         public QuoteTaskList Tasks { get; private set; }
 
         public QuoteWFLinkList TaskLinks { get; private set; }
+
+        /// <summary>The day the workflow is planned to end: TotalDays after its start.</summary>
+        public DateTime CompletionDate
+        {
+            get { return StartDate.AddDays(TotalDays); }
+        }
+
+        /// <summary>
+        /// Takes the workflow template over: its ID, length and steps, and its tasks and links as this quote's, starting today.
+        /// </summary>
+        public void CopyDataFromWorkflow(Workflow workflow)
+        {
+            WorkflowID = workflow.WorkflowID;
+            StartDate = DateTime.Today;
+            TotalDays = workflow.NumberOfDays;
+            Steps.Clear();
+            foreach (WorkflowStep step in workflow.Steps)
+                Steps.Add(step.Clone());
+            GroupIDs.Clear();
+            GroupIDs.AddRange(workflow.GroupIDs);
+            TasksToDelete.AddRange(Tasks);
+            Tasks.Clear();
+            TaskLinks.Clear();
+            foreach (WorkflowTask task in workflow.Tasks)
+                Tasks.Add(new QuoteTask(QuoteID, QuoteNumber, task));
+            foreach (WorkflowLink link in workflow.TaskLinks)
+                TaskLinks.Add(new QuoteWFLink(link, Tasks));
+        }
+
+        public void RemoveLink(QuoteWFLink link)
+        {
+            TaskLinks.Remove(link);
+        }
+
+        /// <summary>
+        /// Takes the tasks made for one line (its custom process) out of the workflow, with their links; they are deleted at the next save.
+        /// </summary>
+        public static void RemoveAllCustomProcessTasksForLine(QuoteWFInfo workflow, Guid lineItemID)
+        {
+            foreach (QuoteTask task in new System.Collections.Generic.List<QuoteTask>(System.Linq.Enumerable.Cast<QuoteTask>(workflow.Tasks)))
+            {
+                if (task.LineItemID != lineItemID)
+                    continue;
+                workflow.TaskLinks.RemoveAll(link => link is QuoteWFLink quoteLink && (quoteLink.ParentTask == task || quoteLink.ChildTask == task));
+                workflow.Tasks.Remove(task);
+                workflow.TasksToDelete.Add(task);
+            }
+        }
 
         /// <summary>
         /// Points both ends of every link at the task of the same SerializationGuid in Tasks.

@@ -11,5 +11,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         CanceledLineDeleted = 3,
         Normal = None,
         Unread = 4,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        NoCharge = 5, ReturnLimSubtotalsReversed,
+        ReturnLIM = Return
     }
 }

@@ -9,6 +9,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Warranty,
 		Searched,
 		None = NotSpecified,
+		Measurement = 4,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		DealerService = 5,
+	    // Members the business logic names (appended).
+	    Outright = 6
 	}
 
     /// <summary>
@@ -28,6 +33,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         Unknown,
         Add,
         Edit,
-        Delete
+        Delete,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        ChildQuoteAddNewLine = 4, ChildQuoteEditExistingLine
     }
 }

@@ -18,5 +18,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Finished,
 		Error,
 		Complete = Finished,
+	    // Members the business logic names (appended).
+	    ApprovedByDesksnap = 12,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		InEngineering = 13, NeedsEngineering, ResubmitEngineering,
+		// Named by 078 (CenterpointQuoteControls).
+		Submitted = 16
 	}
 }

@@ -5,6 +5,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		None,
 		LineItem,
 		Quote,
-		QuoteOptional
+		QuoteOptional,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		PurchaseOrderLine = 4
 	}
 }

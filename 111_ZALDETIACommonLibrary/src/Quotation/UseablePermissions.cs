@@ -12,6 +12,12 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		FilteredRemove = NotValidForProductGroup,
 		FilteredPrompt = PricingNotValid,
 		Filtered = NotValidForStartStopDate,
-		All = Valid
+		All = Valid,
+	    // Members the business logic names (appended).
+	    WriteProtectedIfNoFilteredSizes = 4,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		CannotUseOutsideDateRange = 5, NotInDateRangeForPricing, NotInDateRangeForShipping, NotUseable, PromptUseable, RequiresFeedback, RestrictedUseable, UnavailableCost,
+		// Named by 123 baseShippingControl (the line may be edited and deleted).
+		EditAndDelete
 	}
 }

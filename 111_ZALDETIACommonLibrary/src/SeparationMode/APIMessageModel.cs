@@ -99,5 +99,7 @@ namespace ZALDETIA.CommonLibrary.SeparationMode
         OffPrem = 2,
         Separated = 3,
         CalnoVio = 4,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        Remote = 5
     }
 }

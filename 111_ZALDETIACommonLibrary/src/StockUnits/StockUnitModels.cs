@@ -22,6 +22,12 @@ namespace ZALDETIA.CommonLibrary.StockUnits
         ByProducts,
         ApplyPriceToCost = 12,
         ApplyPriceToSellingPrice = 13,
+        // Members the business logic names (appended).
+        FullWithFin = 14,
+        SmallMergeWithFin = 15,
+        SmallMergeWithoutFin = 16,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        Manual = 17, ProductModelOption
     }
 
     public enum StockUnitPriceModActions

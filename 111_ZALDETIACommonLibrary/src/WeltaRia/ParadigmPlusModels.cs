@@ -338,7 +338,17 @@ namespace WeltaRia
         Error = 7,
         Fatal = 8,
         MustCreateBackOrder = 9,
-        Information = 10
+        Information = 10,
+        // Members the business logic names (appended).
+        HardStopE = 11,
+        NoRestriction = 12,
+        OK = 13,
+        Unit = 14,
+        Unknown = 15,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        Option = 16,
+        // 154's name for the soft level (3, what LimitationForUpdatePK.DetermineLevels counts as soft).
+        SoftLimitation = SoftWarning
     }
 
     public enum LimitationSources
@@ -346,7 +356,11 @@ namespace WeltaRia
         Question = 0,
         Dimension = 1,
         Other = 2,
-        Dimensions = Dimension
+        Dimensions = Dimension,
+        // Members the business logic names (appended).
+        Configuration = 3,
+        DrawingTooBig = 4,
+        System = 5
     }
 
     /// <summary>
@@ -363,7 +377,12 @@ namespace WeltaRia
         GrillePattern = 6,
         GrilleApplication = 7,
         Configuration = 8,
-        SingleValue = 9
+        SingleValue = 9,
+        // Members the business logic names (appended).
+        GeneralMessage = 10,
+        GrilleTypeQuestion = 11,
+        Hard = 12,
+        NomenclatureReverseLookup = 13
     }
 
     /// <summary>

@@ -326,5 +326,14 @@ namespace BaseQuoteHeaderResources {
                 return ResourceManager.GetString("YouMustSelectAValidNumberBetween1And100", resourceCulture);
             }
         }
+        
+        /// <summary>
+        ///   Looks up a localized string similar to Unusable pricing kit options.
+        /// </summary>
+        internal static string UnusablePricingKitOptions {
+            get {
+                return ResourceManager.GetString("UnusablePricingKitOptions", resourceCulture);
+            }
+        }
     }
 }

@@ -279,7 +279,9 @@ namespace ZALDETIA.AutoloaderLib.Shared
 		/// </summary>
 		None,
 		Full,
-		Incremental
+		Incremental,
+		/// <summary>Named by the configurator call (a PK of full and incremental parts together).</summary>
+		IncrementalCombined
 	}
 
 	public enum VersionType

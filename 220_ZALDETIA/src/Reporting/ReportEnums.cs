@@ -18,12 +18,14 @@ namespace ZALDETIA.Reporting {
         CompressedTiff = 1,
         UncompressedTiff = 2,
         MHtml = 3,
-        Html = 4
+        Html = 4,
+        Tiff = 5
     }
 
     public enum TabletReportViewerAction {
         None = 0,
         AddSignature = 1,
-        Email = 2
+        Email = 2,
+        EmailSignature = 3
     }
 }

@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.PrefsControlSupport;
 using System.Diagnostics;
 using System.Resources;
 

@@ -11,6 +11,7 @@ using System.Windows.Controls.Primitives;
 using System.Windows.Documents;
 using System.Windows.Media;
 using System.Windows.Media.Animation;
+using Geometry = System.Windows.Media.Geometry;
 
 
 namespace ZALDETIA.GlobalChanges

@@ -19,14 +19,11 @@ using System.Globalization;
 using System.Threading;
 using System.Drawing;
 using ZALDETIA.HelperClasses;
-using ZALDETIA.UserBr;
 using System.Windows;
 using ZALDETIA.LocalDataAccess;
-using ZALDETIA.UserBr.UIUtility;
 using System.Windows.Forms;
 using System.Windows.Controls.Primitives;
 using PrefsGlobalChangesResources;
-using ZALDETIA.CommonLibrary.Quotation.TouchQuoteClasses;
 using System.Windows.Threading;
 
 namespace ZALDETIA.GlobalChanges

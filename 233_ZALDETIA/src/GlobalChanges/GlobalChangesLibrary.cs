@@ -6,7 +6,9 @@ namespace ZALDETIA.GlobalChanges
     public enum GlobalChangesContext
     {
         CenterPoint,
-        TestHarness
+        TestHarness,
+        OldParadigm,
+        ClientLocal
     }
 
     /// <summary>

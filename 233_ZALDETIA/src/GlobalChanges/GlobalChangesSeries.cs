@@ -775,7 +775,7 @@ namespace ZALDETIA.GlobalChanges
                 {
                     foreach (clsLineItemMaster lim in oQuote.LineItemMasters)
                     {
-                        if (lim.LineItems.Count > 0 && lim.LineItems[0].ConfiguratorType == ConfiguratorTypes.StgArray)
+                        if (lim.LineItems.Count > 0 && ((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.StgArray)
                         {
                             currentBrandID = lim.BrandID;
                             break;

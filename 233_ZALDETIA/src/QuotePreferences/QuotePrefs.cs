@@ -12,7 +12,6 @@ using WeltaRia.ProgrammingPoints;
 using ZALDETIA.User;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.CommonUI;
 
 namespace ZALDETIA.QuotePreferences
 {

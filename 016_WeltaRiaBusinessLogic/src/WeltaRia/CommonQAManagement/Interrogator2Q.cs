@@ -676,7 +676,7 @@ namespace WeltaRia.CommonQAManagement
     /// <param name="WindowGroup">The WindowGroup to update.</param>
     /// <param name="DoSetupSteps">True to set up the grille engine steps.</param>
     /// <param name="DoGrilles">True to also make the common grilles.</param>
-    public static void UpdateLegacyCommonStructures(AWindowGroup WindowGroup, bool DoSetupSteps, bool DoGrilles)
+    public static void UpdateLegacyCommonStructures(AWindowGroup WindowGroup, bool DoSetupSteps = true, bool DoGrilles = true)
     {
       new Interrogator2D(WindowGroup).MakeCommonDimensions();
       if(DoSetupSteps)

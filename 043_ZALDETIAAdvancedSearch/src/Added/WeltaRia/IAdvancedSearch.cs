@@ -17,6 +17,10 @@ namespace WeltaRia
         NameGUIDList Clients { get; }
         NameGUIDList SalesReps { get; }
         QuoteSearchContext SearchContext { get; set; }
+        /// <summary>The extra lists of values some search fields offer (customer numbers, client integration IDs).</summary>
+        ArrayList ExtraField1 { get; }
+        NameGUIDList ExtraField2 { get; }
+        NameGUIDList ExtraField3 { get; }
         bool UseWebService { get; set; }
         bool SearchArchive { get; set; }
         void Initialize();

@@ -49,7 +49,7 @@ namespace ZALDETIA.CallOldParadigm
                     oConfigurator.ParentConfiguratorType = mainParams.ParentConfiguratorType;
                     // also set the configurator force save sku code. 
                     // this bool will allow us to force a save of the cyscape sku code stored in our database during batch reverse lookup
-                    bEditSuccess = oConfigurator.UpdateStockUnitProductKnowledge(ref li, ref modificationsXML, false, ForceSaveSKUs, ref HashCodes, ref OverridePriceModsPerLine);
+                    bEditSuccess = oConfigurator.UpdateStockUnitProductKnowledge(ref li, ref modificationsXML, false, ForceSaveSKUs, out HashCodes, out OverridePriceModsPerLine);
                     UpdateStateAfterConfigurator(oConfigurator, oConfiguratorAppDomainInterface, useSeparateAppDomainInterface);
 
                     //This sets the updated LineItem values in the nested main params object                    
@@ -69,7 +69,7 @@ namespace ZALDETIA.CallOldParadigm
         public bool DoStockUnitReverseLookup(CommonLibrary.Quotation.clsLineItemMaster lineItemMaster, bool generateAllHashCodes, out CommonLibrary.StockUnits.StockUnitHashCodeList hashCodes) {
             bool success = false;
             hashCodes = null;
-            CommonLibrary.ConfiguratorStruct configuratorToUse = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Base);
+            CommonLibrary.ConfiguratorStruct configuratorToUse = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
 
             AppDomain appDomain;
             IConfiguratorNoDomain oConfigurator;
@@ -85,7 +85,7 @@ namespace ZALDETIA.CallOldParadigm
                     SetupConfigurator(oConfiguratorAppDomainInterface, configuratorToUse, gClientID, false, false, false, false, DateTime.MinValue, lineItemMaster.BrandID, false, (appDomain != null));
                     var lineItemMasterSerialization = lineItemMaster.GetSerialization();
                     string hashCodesString = null;
-                    success = oConfiguratorAppDomainInterface.DoStockUnitReverseLookup(ref lineItemMasterSerialization, generateAllHashCodes, ref hashCodesString);
+                    success = oConfiguratorAppDomainInterface.DoStockUnitReverseLookup(ref lineItemMasterSerialization, generateAllHashCodes, out hashCodesString);
                     // Only the local parameter is reassigned here; since lineItemMaster is not
                     // ref, the caller's object does not see the rebuilt line.
                     lineItemMaster = new clsLineItemMaster();
@@ -93,7 +93,7 @@ namespace ZALDETIA.CallOldParadigm
                 } else {
                     SetupConfigurator(oConfigurator, configuratorToUse, gClientID, false, false, false, false, DateTime.MinValue, lineItemMaster.BrandID, false, false);
                     //Need to do this here because we need a different stock unit configurator in order to do the various lookups.
-                    success = oConfigurator.DoStockUnitReverseLookup(lineItemMaster, generateAllHashCodes, ref hashCodes);
+                    success = oConfigurator.DoStockUnitReverseLookup(lineItemMaster, generateAllHashCodes, out hashCodes);
                 }
                 UpdateStateAfterConfigurator(oConfigurator, oConfiguratorAppDomainInterface);
             } finally {
@@ -286,7 +286,7 @@ namespace ZALDETIA.CallOldParadigm
         public int CallAddFormForWindowsetID(int BrandID, ref System.Drawing.Image WindowsetDisplayImage, ref string WindowsetDisplayName) {
             int wsID = 0;
             //Create Configurator - Make Isolated Call
-            CommonLibrary.ConfiguratorStruct ToUse = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Base);
+            CommonLibrary.ConfiguratorStruct ToUse = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             AppDomain appDomain = null;
             IConfigurator oConfigurator = RetrieveConfigurator(ToUse, ref appDomain);
             Guid gClientID = GetQuoteClientID();
@@ -333,20 +333,20 @@ namespace ZALDETIA.CallOldParadigm
         }
         #region Parameter Setup
         private void SetLineItemMasterParams(ConfiguratorLineItemMasterParams Params, 
-            clsLineItemMaster LineItemMaster, bool UpdatePreferences, PreferenceGroupList Preferences) {
+            clsLineItemMaster LineItemMaster, bool UpdatePreferences, PreferenceGroupList Preferences = null) {
             SetLineItemMasterParams(Params, (LineItemMasterList)null, LineItemMaster, UpdatePreferences, Preferences);
         }
 
         private void SetLineItemMasterParams(ConfiguratorLineItemMasterParams Params, 
             LineItemMasterList LineItemMasterList, clsLineItemMaster LineItemMaster, 
-            bool UpdatePreferences, PreferenceGroupList Preferences) {
+            bool UpdatePreferences, PreferenceGroupList Preferences = null) {
             SetLineItemMasterParams(Params, LineItemMasterList, LineItemMaster, string.Empty, string.Empty, UpdatePreferences, Preferences);
         }
 
         private void SetLineItemMasterParams(ConfiguratorLineItemMasterParams Params, 
             LineItemMasterList LineItemMasterList, clsLineItemMaster LineItemMaster, 
             string QuickCode, string ErrorMessage,
-            bool UpdatePreferences, PreferenceGroupList Preferences) {
+            bool UpdatePreferences, PreferenceGroupList Preferences = null) {
             
             // Params is passed by value, so a new object created here never reaches the caller.
             // Only a non-null Params that gets Reset and filled is seen outside.
@@ -365,7 +365,7 @@ namespace ZALDETIA.CallOldParadigm
         #endregion
 
         public CommonLibrary.ManufacturerMeasurementTypes GetMeasurementType(int BrandID) {
-            CommonLibrary.ConfiguratorStruct version = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Base);
+            CommonLibrary.ConfiguratorStruct version = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             return GetMeasurementType(BrandID, version);
         }
         
@@ -393,7 +393,7 @@ namespace ZALDETIA.CallOldParadigm
         }
 
         public void LoadTranslationsData() {
-            CommonLibrary.ConfiguratorStruct version = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Base);
+            CommonLibrary.ConfiguratorStruct version = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             // Translations are loaded only for an in-process configurator. With server or
             // app-domain access nothing runs, and Cleanup receives null.
             bool useServerAccess = UseAppDomainInterface(version);
@@ -414,7 +414,7 @@ namespace ZALDETIA.CallOldParadigm
         }
 
         public LineItemMasterList MakeMultipleLinesFromOneLIM(CommonLibrary.Quotation.clsLineItemMaster lim, clsLineItemMaster baseLIMObjectForNewLine) {
-            CommonLibrary.ConfiguratorStruct ToUse = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Base);
+            CommonLibrary.ConfiguratorStruct ToUse = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             Guid ClientGuid = GetQuoteClientID();
             int brandID = lim.BrandID;
 

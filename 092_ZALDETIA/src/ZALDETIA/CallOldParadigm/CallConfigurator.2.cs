@@ -219,7 +219,7 @@ namespace ZALDETIA.CallOldParadigm
                 // See if the user decided to copy over some of the new lines
                 bAssumingConfiguration = !bConfiguratorNewLIMSucceeded && configuratorNoDomain.ReturnCode == ConfiguratorReturnCode.ChoiceUseCurrentRead;
                 returnCodeSupplement = configuratorNoDomain.ReturnCodeSupplement;
-                bSwitchingConfiguration = !bConfiguratorNewLIMSucceeded && configuratorNoDomain.ReturnCode == ConfiguratorReturnCode.UserFeedbackSwitchConfigurators;
+                bSwitchingConfiguration = !bConfiguratorNewLIMSucceeded && configuratorNoDomain.ReturnCode == ConfiguratorReturnCode.SwitchConfigurators;
                 UpdateStateAfterConfigurator(configuratorNoDomain, oConfigurator, false);
             }
             catch (ZALDETIA.CommonLibrary.MissingPKException e)
@@ -261,7 +261,7 @@ namespace ZALDETIA.CallOldParadigm
         }
 
         private void AfterNewLineItems(LineItemMasterList newLines, Guid skipLineItemMasterID, ZALDETIA.CommonLibrary.ConfiguratorClasses configuratorClass,
-            int firstNewBaseNumber, bool canAddParts, bool switchConfig, bool switchConfigForEdit,  string quickCode, bool specialOrder)
+            int firstNewBaseNumber, bool canAddParts = false, bool switchConfig = false, bool switchConfigForEdit = false,  string quickCode = null, bool specialOrder = false)
         {
             AfterNewLineItems(newLines, skipLineItemMasterID, configuratorClass, firstNewBaseNumber, canAddParts, switchConfig, switchConfigForEdit, quickCode, specialOrder,
                 GetQuoteClientID(), m_oQuote,
@@ -539,7 +539,7 @@ namespace ZALDETIA.CallOldParadigm
 
                     string updatedLineItemMastersSerialization = oConfigurator.BuildLineItemMastersFromAssessment(linesToBuild.GetSerialization(true), configuratorCalledFromPurchaseView);
 
-                    bConfigureChosen = oConfigurator.ReturnCode == ConfiguratorReturnCode.Success;
+                    bConfigureChosen = oConfigurator.ReturnCode == ConfiguratorReturnCode.Normal;
 
                     // Load back the updated LIMs
                     if (bConfigureChosen && !string.IsNullOrEmpty(updatedLineItemMastersSerialization))
@@ -564,7 +564,7 @@ namespace ZALDETIA.CallOldParadigm
 
                     updatedLines = configuratorNoDomain.BuildLineItemMastersFromAssessment(linesToBuild, configuratorCalledFromPurchaseView);
                     
-                    bConfigureChosen = configuratorNoDomain.ReturnCode == ConfiguratorReturnCode.Success;
+                    bConfigureChosen = configuratorNoDomain.ReturnCode == ConfiguratorReturnCode.Normal;
                 }
 
                 UpdateStateAfterConfigurator(configuratorNoDomain, oConfigurator, true);
@@ -701,7 +701,7 @@ namespace ZALDETIA.CallOldParadigm
 
                 bAssumingConfiguration = !bConfiguratorNewLIMSucceeded && configuratorNoDomain.ReturnCode == ConfiguratorReturnCode.ChoiceUseCurrentRead;
                 returnCodeSupplement = configuratorNoDomain.ReturnCodeSupplement;
-                bSwitchingConfiguration = !bConfiguratorNewLIMSucceeded && configuratorNoDomain.ReturnCode == ConfiguratorReturnCode.UserFeedbackSwitchConfigurators;
+                bSwitchingConfiguration = !bConfiguratorNewLIMSucceeded && configuratorNoDomain.ReturnCode == ConfiguratorReturnCode.SwitchConfigurators;
                 UpdateStateAfterConfigurator(configuratorNoDomain, oConfigurator, false);
             }
             catch (ZALDETIA.CommonLibrary.MissingPKException e)

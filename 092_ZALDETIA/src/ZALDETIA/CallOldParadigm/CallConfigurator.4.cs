@@ -615,9 +615,9 @@ namespace ZALDETIA.CallOldParadigm
                 // children, all three flags end up cleared.
                 if (updatedLine.LineItems.Count > 0)
                 {
-                    if (updatedLine.LineItems[0].LineItems.Count > 0) //Pass Up Pre Fin Data from line item children
+                    if (((clsLineItem)updatedLine.LineItems[0]).LineItems.Count > 0) //Pass Up Pre Fin Data from line item children
                     {
-                        foreach (clsLineItem childItem in updatedLine.LineItems[0].LineItems)
+                        foreach (clsLineItem childItem in ((clsLineItem)updatedLine.LineItems[0]).LineItems)
                         {
                             pkPreFinish |= childItem.PKPreFinished;
                             preFinish |= childItem.PreFinished;
@@ -629,14 +629,14 @@ namespace ZALDETIA.CallOldParadigm
                     }
                     // The PK finish flag is written only for unit or composite lines, while
                     // PreFinished and the warranty flag are always overwritten.
-                    if (updatedLine.LineItems[0].HasUnitOrCompositeLines())
+                    if (((clsLineItem)updatedLine.LineItems[0]).HasUnitOrCompositeLines())
                     {
-                        updatedLine.LineItems[0].PKPreFinished = pkPreFinish;
+                        ((clsLineItem)updatedLine.LineItems[0]).PKPreFinished = pkPreFinish;
                     }
-                    updatedLine.LineItems[0].PreFinished = preFinish;
+                    ((clsLineItem)updatedLine.LineItems[0]).PreFinished = preFinish;
 
                     // ticket 1000529
-                    updatedLine.LineItems[0].PKExtendedInstallWarranty = extendWarranty;
+                    ((clsLineItem)updatedLine.LineItems[0]).PKExtendedInstallWarranty = extendWarranty;
                 }
             }
 

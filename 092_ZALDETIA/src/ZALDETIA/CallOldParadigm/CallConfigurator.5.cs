@@ -20,7 +20,7 @@ namespace ZALDETIA.CallOldParadigm
     public bool UpdatePrice(ref clsLineItemMaster oIM, bool KeepPrices, bool KeepCustomerPrices, bool UseLastestPK, ref string ErrorMessage, bool forCopy)
     {
       bool flag = false;
-      if (CallConfigurator.ValidData(oIM, AssessmentModes.EndUser))
+      if (ValidData(oIM, AssessmentModes.No))
       {
         ConfiguratorStruct configStruct;
         // With UseLastestPK the current configurator version is used. Otherwise the version
@@ -123,7 +123,7 @@ namespace ZALDETIA.CallOldParadigm
     /// </summary>
     public void PreloadData()
     {
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       bool flag = this.UseAppDomainInterface(configuratorStruct);
       IConfiguratorNoDomain configurator = null;
       if (!flag)
@@ -155,7 +155,7 @@ namespace ZALDETIA.CallOldParadigm
     public bool CreatePKCache()
     {
       bool flag1 = false;
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("The PK cache cannot be loaded using an application domain");
       IConfiguratorNoDomain nodomainConfigurator = this.CreateConfigurator(configuratorStruct);
@@ -188,10 +188,10 @@ namespace ZALDETIA.CallOldParadigm
       {
         ConfiguratorPKCacheList pkCacheList = new ConfiguratorPKCacheList();
         ConfiguratorPKCache configuratorPkCache = new ConfiguratorPKCache();
-        configuratorPkCache.ConfiguratorType = ConfiguratorTypes.PK;
+        configuratorPkCache.ConfiguratorType = ConfiguratorTypes.WindowAndDoor;
         configuratorPkCache.LimitedToVersion = this.oCS.Version;
         configuratorPkCache.PKDataCache = WindowAndDoorCache;
-        pkCacheList.Add(ConfiguratorTypes.PK, configuratorPkCache);
+        pkCacheList.Add(ConfiguratorTypes.WindowAndDoor, configuratorPkCache);
         clsApplicationObject.ConfiguratorPKCaches = pkCacheList;
       }
       return flag;
@@ -206,7 +206,7 @@ namespace ZALDETIA.CallOldParadigm
     public Guid? GetQuestionGroupForWindowQuestion(Guid QuestionID, int BrandID)
     {
       Guid? nullable = new Guid?();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);
@@ -231,7 +231,7 @@ namespace ZALDETIA.CallOldParadigm
     public NameGuidValueList GetWindowQuestionGroupsForBrand(int BrandID)
     {
       NameGuidValueList nameGuidValueList = new NameGuidValueList();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);
@@ -253,7 +253,7 @@ namespace ZALDETIA.CallOldParadigm
     public NameGuidValueList GetWindowQuestionsForBrand(Guid GroupID, int BrandID)
     {
       NameGuidValueList nameGuidValueList = new NameGuidValueList();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);
@@ -275,7 +275,7 @@ namespace ZALDETIA.CallOldParadigm
     public NameGuidValueList GetWindowAnswersForBrand(Guid QuestionID, int BrandID)
     {
       NameGuidValueList nameGuidValueList = new NameGuidValueList();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);
@@ -297,7 +297,7 @@ namespace ZALDETIA.CallOldParadigm
     public SeriesWindowSetInfoList GetSeriesForBrand(int BrandID)
     {
       SeriesWindowSetInfoList setInfoList = new SeriesWindowSetInfoList();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);
@@ -322,7 +322,7 @@ namespace ZALDETIA.CallOldParadigm
     public InTreeList GetProductTreeForBrand(int brandID)
     {
       InTreeList inTreeList = new InTreeList();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);
@@ -344,7 +344,7 @@ namespace ZALDETIA.CallOldParadigm
     public InTreeList GetProductCategoriesForBrand(int brandID)
     {
       InTreeList inTreeList = new InTreeList();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);
@@ -366,7 +366,7 @@ namespace ZALDETIA.CallOldParadigm
     public InTreeList GetSeriesFamiliesForBrand(int brandID)
     {
       InTreeList inTreeList = new InTreeList();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);
@@ -388,7 +388,7 @@ namespace ZALDETIA.CallOldParadigm
     public NameGuidValueList GetWrappingQuestionGroupsForBrand(int BrandID)
     {
       NameGuidValueList nameGuidValueList = new NameGuidValueList();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);
@@ -410,7 +410,7 @@ namespace ZALDETIA.CallOldParadigm
     public NameGuidValueList GetWrappingQuestionsForBrand(Guid GroupID, int BrandID)
     {
       NameGuidValueList nameGuidValueList = new NameGuidValueList();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);
@@ -432,7 +432,7 @@ namespace ZALDETIA.CallOldParadigm
     public NameGuidValueList GetWrappingAnswersForBrand(Guid WrappingQuestionID, int BrandID)
     {
       NameGuidValueList nameGuidValueList = new NameGuidValueList();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);
@@ -454,7 +454,7 @@ namespace ZALDETIA.CallOldParadigm
     public Guid? GetQuestionGroupForWrappingQuestion(Guid QuestionID, int BrandID)
     {
       Guid? nullable = new Guid?();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);
@@ -476,7 +476,7 @@ namespace ZALDETIA.CallOldParadigm
     public NameGuidValueList GetWindowsetQuestionsForBrand(int BrandID)
     {
       NameGuidValueList nameGuidValueList = new NameGuidValueList();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not Implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);
@@ -498,7 +498,7 @@ namespace ZALDETIA.CallOldParadigm
     public NameGuidValueList GetWindowsetAnswersForBrand(Guid QuestionID, int BrandID)
     {
       NameGuidValueList nameGuidValueList = new NameGuidValueList();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not Implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);
@@ -520,7 +520,7 @@ namespace ZALDETIA.CallOldParadigm
     public NameGuidValueList GetGrilleAppQuestionsForBrand(int BrandID)
     {
       NameGuidValueList nameGuidValueList = new NameGuidValueList();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not Implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);
@@ -542,7 +542,7 @@ namespace ZALDETIA.CallOldParadigm
     public NameGuidValueList GetGrilleAppAnswersForBrand(Guid QuestionID, int BrandID)
     {
       NameGuidValueList nameGuidValueList = new NameGuidValueList();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not Implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);
@@ -568,7 +568,7 @@ namespace ZALDETIA.CallOldParadigm
     public NameIDList GetGrilleAppsForBrand(int BrandID)
     {
       NameIDList nameIdList = new NameIDList();
-      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.PK);
+      ConfiguratorStruct configuratorStruct = this.ObtainConfiguratorStruct(this.oCS, this.m_bUseLatestPK, ConfiguratorClasses.Primary);
       if (this.UseAppDomainInterface(configuratorStruct))
         throw new Exception("Not Implemented");
       IConfiguratorNoDomain nodomainConfigurator = this.RetrieveConfigurator(configuratorStruct);

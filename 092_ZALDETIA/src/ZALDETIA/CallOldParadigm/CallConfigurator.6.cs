@@ -25,7 +25,7 @@ namespace ZALDETIA.CallOldParadigm
             // Each brand lookup builds its configurator from the latest PK setting of this
             // instance. It passes an empty client ID and a minimum date, because only brand data
             // is being read.
-            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.ConfiguratorClass);
+            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             bool bDomain = UseAppDomainInterface(oCSNew);
             IConfiguratorNoDomain config = null;
 
@@ -60,7 +60,7 @@ namespace ZALDETIA.CallOldParadigm
         public NameIDList GetMullsForBrand(int BrandID, int Orientation)
         {
             NameIDList oMulls = new NameIDList();
-            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.ConfiguratorClass);
+            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             bool bDomain = UseAppDomainInterface(oCSNew);
             IConfiguratorNoDomain oConfig = null;
 
@@ -92,7 +92,7 @@ namespace ZALDETIA.CallOldParadigm
         public NameGuidValueList GetMullValuesForBrand(int BrandID)
         {
             NameGuidValueList oMullValues = new NameGuidValueList();
-            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.ConfiguratorClass);
+            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             bool bDomain = UseAppDomainInterface(oCSNew);
             IConfiguratorNoDomain oConfig = null;
 
@@ -124,7 +124,7 @@ namespace ZALDETIA.CallOldParadigm
         public NameIDList GetMullExtensibleQuestionsForBrand(int BrandID)
         {
             NameIDList oMullExtensibleQuestions = new NameIDList();
-            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.ConfiguratorClass);
+            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             bool bDomain = UseAppDomainInterface(oCSNew);
             IConfiguratorNoDomain config = null;
 
@@ -155,7 +155,7 @@ namespace ZALDETIA.CallOldParadigm
         public NameIDList GetMullExtensibleAnswersForBrand(int QuestionID, int BrandID)
         {
             NameIDList oMullExtensibleAnswers = new NameIDList();
-            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.ConfiguratorClass);
+            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             bool bDomain = UseAppDomainInterface(oCSNew);
             IConfiguratorNoDomain config = null;
 
@@ -188,7 +188,7 @@ namespace ZALDETIA.CallOldParadigm
         public NameGuidValueList GetWindowDimensionsForBrand(int BrandID)
         {
             NameGuidValueList oDimensions = new NameGuidValueList();
-            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.ConfiguratorClass);
+            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             bool bDomain = UseAppDomainInterface(oCSNew);
             IConfiguratorNoDomain config = null;
 
@@ -219,7 +219,7 @@ namespace ZALDETIA.CallOldParadigm
         public NameGuidValueList GetWindowDimensionAnswersForBrand(Guid WindowDimensionID, int BrandID)
         {
             NameGuidValueList oDimensionAnswers = new NameGuidValueList();
-            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.ConfiguratorClass);
+            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             bool bDomain = UseAppDomainInterface(oCSNew);
             IConfiguratorNoDomain config = null;
             if (bDomain)
@@ -249,7 +249,7 @@ namespace ZALDETIA.CallOldParadigm
         public NameGuidValueList GetWindowsetDimensionsForBrand(int BrandID)
         {
             NameGuidValueList oDimensions = new NameGuidValueList();
-            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.ConfiguratorClass);
+            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             bool bDomain = UseAppDomainInterface(oCSNew);
             IConfiguratorNoDomain config = null;
 
@@ -279,7 +279,7 @@ namespace ZALDETIA.CallOldParadigm
         public NameGuidValueList GetWindowsetDimensionAnswersForBrand(Guid DimensionID, int BrandID)
         {
             NameGuidValueList oDimensionAnswers = new NameGuidValueList();
-            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.ConfiguratorClass);
+            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             bool bDomain = UseAppDomainInterface(oCSNew);
             IConfiguratorNoDomain config = null;
 
@@ -310,7 +310,7 @@ namespace ZALDETIA.CallOldParadigm
         public NameIDList GetMullTypes(int BrandID)
         {
             NameIDList oMullTypes = new NameIDList();
-            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.ConfiguratorClass);
+            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             bool bDomain = UseAppDomainInterface(oCSNew);
             IConfiguratorNoDomain config = null;
 
@@ -343,7 +343,7 @@ namespace ZALDETIA.CallOldParadigm
             List<AssessmentTQGridConfiguration> oGridConfigurations = null;
 
             Guid quoteClientID = GetQuoteClientID();
-            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.ConfiguratorClass);
+            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             
             IConfiguratorNoDomain configNoDomain;
             IConfigurator config;
@@ -417,7 +417,7 @@ namespace ZALDETIA.CallOldParadigm
         public BrandList GetBrands(BrandList brands, bool allowPKModifications, bool allowNomenclatureBrands)
         {
             Guid quoteClientID = GetQuoteClientID();
-            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.ConfiguratorClass);
+            ConfiguratorStruct oCSNew = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             AppDomain oADomain;
             IConfigurator oConfig;
             IConfiguratorNoDomain configNoDomain;
@@ -704,7 +704,7 @@ namespace ZALDETIA.CallOldParadigm
                                     mainParams.ChangesXml = ConfiguratorUtilities.GenerateErrorXml(
                                         underlyingMessage,
                                         ZALDETIA.CommonLibrary.ConfiguratorAndEditor.
-                                            PKConversionErrorLevelsCommonLibrary.Fatal,
+                                            PKConversionErrorLevelsCommonLibrary.FatalError,
                                         underlyingMessage);
                                     return false;
                                 }
@@ -849,7 +849,7 @@ namespace ZALDETIA.CallOldParadigm
                             (ChangesXML.Length > 0) &&
                                     !ConfiguratorUtilities.HasMessage(
                                 ChangesXML,
-                                ZALDETIA.CommonLibrary.ConfiguratorAndEditor.PKConversionErrorLevelsCommonLibrary.Fatal);
+                                ZALDETIA.CommonLibrary.ConfiguratorAndEditor.PKConversionErrorLevelsCommonLibrary.FatalError);
                     }
 
                     // This runs for every pass, including intermediate steps, and for failed

@@ -100,7 +100,7 @@ namespace ZALDETIA.CallOldParadigm
         public object RunCustomPKFunction(int brandID, int libraryId, string functionName, bool createWindowgroupFromFirstParameter, object[] parameters)
         {
             object RetVal = null;
-            ConfiguratorStruct CS = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.PARADIGM);
+            ConfiguratorStruct CS = ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
 
             AppDomain tmpAppDomain;
             ParadigmPlus.IConfigurator tmpIConfigNet;
@@ -222,7 +222,7 @@ namespace ZALDETIA.CallOldParadigm
         {
             bool RetVal = false;
 
-            if (ValidData(copyParams.LineItemMaster, ParadigmPlus.AssessmentModes.DO_NOT_ASSUME_ASSESSMENT))
+            if (ValidData(copyParams.LineItemMaster, ParadigmPlus.AssessmentModes.No))
             {
                 if (copyParams.UseThreadedDialog)
                 {
@@ -269,7 +269,7 @@ namespace ZALDETIA.CallOldParadigm
                 // the line. The local data access is preferred, falling back to oDA when it is
                 // null.
                 ConfiguratorStruct CS = ObtainConfiguratorStruct((oLDA ?? (ZALDETIA.IDataAccess.IDataAccess)oDA)
-                    .GetNewestVersion(oLI.ConfiguratorID), m_bUseLatestPK, ConfiguratorClasses.PARADIGM);
+                    .GetNewestVersion(oLI.ConfiguratorID), m_bUseLatestPK, ConfiguratorClasses.Primary);
 
                 AppDomain tmpAppDomain;
                 ParadigmPlus.IConfigurator tmpIConfigNet;
@@ -543,7 +543,7 @@ namespace ZALDETIA.CallOldParadigm
             // The version is looked up with the master's own class, but the configurator is always
             // obtained as PARADIGM.
             ConfiguratorStruct CS = ObtainConfiguratorStruct((oLDA ?? (ZALDETIA.IDataAccess.IDataAccess)oDA)
-                .GetVersionInfo(oIM.ConfiguratorVersion, oIM.ConfiguratorClass), m_bUseLatestPK, ConfiguratorClasses.PARADIGM);
+                .GetVersionInfo(oIM.ConfiguratorVersion, oIM.ConfiguratorClass), m_bUseLatestPK, ConfiguratorClasses.Primary);
             ParadigmPlus.GlobalChangesSeriesParameters oP =
                 new ParadigmPlus.GlobalChangesSeriesParameters(
                 oIM,
@@ -614,7 +614,7 @@ namespace ZALDETIA.CallOldParadigm
             param.PKUpdateMessages = string.Empty;
 
             CommonLibrary.Quotation.clsLineItemMaster LIM = param.LIM;
-            ParadigmPlus.AssessmentModes mode = ParadigmPlus.AssessmentModes.DO_NOT_ASSUME_ASSESSMENT;
+            ParadigmPlus.AssessmentModes mode = ParadigmPlus.AssessmentModes.No;
             if (param.ForAssessment)
             {
                 mode = ParadigmPlus.AssessmentModes.VERIFY_ASSESSMENT;
@@ -643,13 +643,13 @@ namespace ZALDETIA.CallOldParadigm
                 // can say about it is the current assessment configurator version.  To be backwards compatible, use
                 // the PARADIGM configurator class.
                 gConfigVersionID = LIM.TouchQuote.AssessmentConfiguratorVersion;
-                configuratorClass = ConfiguratorClasses.PARADIGM;
+                configuratorClass = ConfiguratorClasses.Primary;
             }
             else if (gConfigVersionID == Guid.Empty && LIM.TouchQuote != null && LIM.TouchQuote.AssessmentConfiguratorVersion != Guid.Empty)
             {
                 // if form was assessed we use other logic that will determine whether this is really an unedited assessment.
                 gConfigVersionID = LIM.TouchQuote.AssessmentConfiguratorVersion;
-                configuratorClass = ConfiguratorClasses.PARADIGM;
+                configuratorClass = ConfiguratorClasses.Primary;
             }
             ConfiguratorStruct CS = ObtainConfiguratorStruct((oLDA ?? (ZALDETIA.IDataAccess.IDataAccess)oDA)
                 .GetVersionInfo(gConfigVersionID, configuratorClass), m_bUseLatestPK,
@@ -733,7 +733,7 @@ namespace ZALDETIA.CallOldParadigm
                 System.Collections.Generic.List<CommonLibrary.Quotation.clsLineItem> oServiceLines = oIM.RemoveServiceLines();
 
                 ConfiguratorStruct CS = ObtainConfiguratorStruct((oLDA ?? (ZALDETIA.IDataAccess.IDataAccess)oDA)
-                    .GetVersionInfo(oIM.ConfiguratorVersion, oIM.ConfiguratorClass), m_bUseLatestPK, ConfiguratorClasses.PARADIGM);
+                    .GetVersionInfo(oIM.ConfiguratorVersion, oIM.ConfiguratorClass), m_bUseLatestPK, ConfiguratorClasses.Primary);
 
                 AppDomain tmpAppDomain;
                 ParadigmPlus.IConfigurator tmpIConfigNet;

@@ -195,11 +195,11 @@ namespace ZALDETIA.CallOldParadigm
                 case ConfiguratorTypes.clsWallPanel:
                     UseNoAppDomainGeneric = true;
                     break;
-                case ConfiguratorTypes.clsWindowDoor:
+                case ConfiguratorTypes.WindowAndDoor:
                     // A window-and-door configurator leaves the app domain when its version ID
                     // matches the no-app-domain version or its PK is incremental (combined or
                     // only). Every other version of it keeps the app domain.
-                    if (gWindowAndDoorNoAppDomain == VersionID || IncrementalType == IncrementalPKTypes.IncrementalCombined || IncrementalType == IncrementalPKTypes.IncrementalOnly)
+                    if (gWindowAndDoorNoAppDomain == VersionID || IncrementalType == IncrementalPKTypes.IncrementalCombined || IncrementalType == IncrementalPKTypes.Incremental)
                         UseNoAppDomainGeneric = true;
                     else
                         UseAppDomain = true;
@@ -214,7 +214,7 @@ namespace ZALDETIA.CallOldParadigm
             if (UseNoAppDomainGeneric)
             {
                 UseAppDomain = this.oUser != null && oUser.ValidateSecurity("AlwaysUseAppDomain");
-                if (!UseAppDomain && type == ConfiguratorTypes.clsWindowDoor)
+                if (!UseAppDomain && type == ConfiguratorTypes.WindowAndDoor)
                     UseNoAppDomainInterface = true;
             }
             return UseAppDomain;
@@ -224,7 +224,7 @@ namespace ZALDETIA.CallOldParadigm
         /// through the no-domain interface, while serialized objects still go to the real proxy.
         /// </summary>
         private void SetupConfigurator(IConfigurator IConfig, ConfiguratorStruct versioninfo, Guid gClientID, Boolean SpecialOrder, Boolean KeepPrices, Boolean KeepCustomerPrices, Boolean PassPreferences, DateTime LastModified,
-                                 int iBrandID, Boolean IsDealerQuoteLine, Boolean InAppDomain, int? PKVendorID,
+                                 int iBrandID, Boolean IsDealerQuoteLine = false, Boolean InAppDomain = false, int? PKVendorID = null,
                                  clsLineItemMaster lineItemMaster = default(clsLineItemMaster), Boolean runNomenclaturePKTest = false, Boolean loadImageOverlayRepository = false,
                                  CPBrandList availableBrands = null, ClientInformationPassedToConfigurator clientInfoForConfigurator = null,
                                  PKVendorList activePKVendors = null, Dictionary<int, Guid> pkVendorClientMapping = null)
@@ -238,7 +238,7 @@ namespace ZALDETIA.CallOldParadigm
         /// can be assigned.
         /// </summary>
         private void SetupConfigurator(IConfiguratorNoDomain IConfig, ConfiguratorStruct versioninfo, Guid gClientID, Boolean SpecialOrder, Boolean KeepPrices, Boolean KeepCustomerPrices, Boolean PassPreferences, DateTime LastModified,
-                                 int iBrandID, Boolean IsDealerQuoteLine, Boolean forCaching, int? PKVendorID,
+                                 int iBrandID, Boolean IsDealerQuoteLine = false, Boolean forCaching = false, int? PKVendorID = null,
                                  clsLineItemMaster lineItemMaster = default(clsLineItemMaster), Boolean runNomenclaturePKTest = false, Boolean loadImageOverlayRepository = false,
                                  CPBrandList availableBrands = null, ClientInformationPassedToConfigurator clientInfoForConfigurator = null,
                                  PKVendorList activePKVendors = null, Dictionary<int, Guid> pkVendorClientMapping = null)
@@ -249,9 +249,9 @@ namespace ZALDETIA.CallOldParadigm
         }
         private void SetupConfigurator(IConfiguratorNoDomain configuratorNoDomain, IConfigurator configurator, Boolean useSeparateAppDomainInterface, ConfiguratorStruct versioninfo, Guid gClientID, Boolean SpecialOrder, Boolean KeepPrices, Boolean KeepCustomerPrices, Boolean PassPreferences, DateTime LastModified,
                                  int iBrandID, Boolean IsDealerQuoteLine, Boolean forCaching, Boolean InAppDomain, int? PKVendorID,
-                                 clsLineItemMaster lineItemMaster, Boolean runNomenclaturePKTest, Boolean loadImageOverlayRepository,
-                                 CPBrandList availableBrands, ClientInformationPassedToConfigurator clientInfoForConfigurator,
-                                 PKVendorList activePKVendors, Dictionary<int, Guid> pkVendorClientMapping)
+                                 clsLineItemMaster lineItemMaster = null, Boolean runNomenclaturePKTest = false, Boolean loadImageOverlayRepository = false,
+                                 CPBrandList availableBrands = null, ClientInformationPassedToConfigurator clientInfoForConfigurator = null,
+                                 PKVendorList activePKVendors = null, Dictionary<int, Guid> pkVendorClientMapping = null)
         {
             // After these two steps both references are usable. Across a domain the wrapper
             // carries the common settings, and the raw configurator receives the serialized quote,
@@ -286,7 +286,7 @@ namespace ZALDETIA.CallOldParadigm
                 {
                     confNoDomainExt.ProgrammingPoints = this.m_oProgrammingPoints;
                     confNoDomainExt.ApplicationObject = this.m_oAppObj;
-                    confNoDomainExt.Quote = this.m_oQuote.SmartClone(skipLineItems: false, forPersistanceAnalytics: false);
+                    confNoDomainExt.Quote = this.m_oQuote.SmartClone(CloneLineItems: true, CloneDeletedItems: false);
                 }
             }
 
@@ -359,7 +359,7 @@ namespace ZALDETIA.CallOldParadigm
                     // totals. The template ID is assigned to the clone after cloning so the clone
                     // always carries it.
                     this.m_oQuote.ComputeAggregateValues();
-                    var quoteClone = this.m_oQuote.SmartClone(skipLineItems: false, forPersistanceAnalytics: false);
+                    var quoteClone = this.m_oQuote.SmartClone(CloneLineItems: true, CloneDeletedItems: false);
                     quoteClone.QuoteTemplateID = this.m_oQuote.QuoteTemplateID;
 
                     configuratorNoDomain.QuoteNoDomain = quoteClone;
@@ -388,7 +388,7 @@ namespace ZALDETIA.CallOldParadigm
                 // With no quote, discounts are dated today. Brand restrictions come from the
                 // user's access, unless checks are skipped or the user can see all brands.
                 discountEffectiveDate = DateTime.Today;
-                configuratorNoDomain.PricingVersion = PricingVersions.defaultValue;
+                configuratorNoDomain.PricingVersion = default(PricingVersions);
 
                 if (this.oLDA != null && this.oUser != null && !SkipUserBrandAccessChecks)
                 {
@@ -417,7 +417,7 @@ namespace ZALDETIA.CallOldParadigm
                 if (PKVendorID.HasValue && PKVendorID.Value > 0)
                 {
                     PKVendor PKVendorInfo;
-                    IDataAccess PKVendorDataAccess;
+                    IDataAccess.IDataAccess PKVendorDataAccess;
                     GetPKVendorClientDBDataAccess(oDA, PKVendorID.Value, out PKVendorInfo, out PKVendorDataAccess);
 
                     // If the vendor is not active or has no data access, no vendor data is set and
@@ -449,7 +449,7 @@ namespace ZALDETIA.CallOldParadigm
                                         oUser, m_oQuote, appliedGlobalPromotionsMap, discountEffectiveDate, lineItemMaster, brand, configuratorNoDomain, false);
 
                     //v3049
-                    this.UpdateClientInfoForConfiguratorFromQuoteCallParadigm(clientInfoForConfigurator, this.oShippingInfo, this.sContactName, this.sContactID, this.alAdditionalDiscounts);
+                    UpdateClientInfoForConfiguratorFromQuoteCallParadigm(clientInfoForConfigurator, this.oShippingInfo, this.sContactName, this.sContactID, this.alAdditionalDiscounts);
 
                     ClientInfo tempClientInfo = clientInfoForConfigurator.ClientInfo;
 
@@ -476,13 +476,13 @@ namespace ZALDETIA.CallOldParadigm
                         else
                         {
                             configuratorNoDomain.CentralizedProductFilterRulesNoDomain =
-                                this.oLDA.LoadCentralizedProductFilterSets(tempClientInfo.ClientID, tempClientInfo.Groupings);
+                                this.oLDA.LoadCentralizedProductFilterSets(tempClientInfo.ClientID, tempClientInfo.Groupings, null);
                         }
                     }
                     else if ((this.m_oAppObj != null) && (this.m_oAppObj.RemoteDataAccessSQL != null))
                         configuratorNoDomain.CentralizedProductFilterRulesNoDomain =
                             this.m_oAppObj.RemoteDataAccessSQL.LoadCentralizedProductFilterSets(tempClientInfo.ClientID,
-                                                                                                tempClientInfo.Groupings);
+                                                                                                tempClientInfo.Groupings, null);
                         //Configurator dll's supporting this will take over logic to load CPFRs
 
                     SetupConfiguratorPKVendorClientInfo(activePKVendors, pkVendorClientMapping,
@@ -572,6 +572,13 @@ namespace ZALDETIA.CallOldParadigm
             // PK last-accessed record is updated only after a successful initialize.
             configuratorNoDomain.InitializeNoDomain(param);
             UpdatePKLastAccessed(versioninfo.Version, configuratorNoDomain.OperatingPath, versioninfo.PKVersion);
+        }
+        /// <summary>
+        /// Fills the process-wide product node image overlay repository from the application's data access, once.
+        /// </summary>
+        private static void LoadProdNodeImageOverlayRepository(clsApplicationObject appObject)
+        {
+            ProdNodeImageOverlayRepository.Instance.LoadProductNodeImageOverlayDataIfRequired(appObject.DataAccess.GetProductTreeImageOverlay);
         }
         /// <summary>
         /// Takes the first active vendor whose ID matches. Both outputs stay null when none

@@ -33,7 +33,7 @@ namespace ZALDETIA.CallOldParadigm
             // non-negative PK version and an application object, and only when the caller asks for
             // them.
             if (gClientID != System.Guid.Empty &&
-                versioninfo.ConfiguratorType == (int)ConfiguratorTypes.Quotation &&
+                versioninfo.ConfiguratorType == (int)ConfiguratorTypes.WindowAndDoor &&
                 versioninfo.PKVersion >= 0 &&
                 appObject != null && 
                 respectBrandVersionFilteringRule)
@@ -579,7 +579,7 @@ namespace ZALDETIA.CallOldParadigm
             return workingPaths;
         }
 
-        private void UpdateLIs(clsLineItemMaster oIM, Guid gClientID, bool KeepPrices, bool KeepCustomerPrices)
+        private void UpdateLIs(clsLineItemMaster oIM, Guid gClientID, bool KeepPrices, bool KeepCustomerPrices = false)
         {
             if (oIM == null)
             {
@@ -654,7 +654,7 @@ namespace ZALDETIA.CallOldParadigm
             }
         }
 
-        private void UpdateStateAfterConfigurator(WeltaRia.IConfiguratorNoDomain configuratorNoDomain, WeltaRia.IConfigurator configurator, bool checkForceQuoteSpecialOrderApproval)
+        private void UpdateStateAfterConfigurator(WeltaRia.IConfiguratorNoDomain configuratorNoDomain, WeltaRia.IConfigurator configurator, bool checkForceQuoteSpecialOrderApproval = false)
         {
             if (configurator != null)
             {
@@ -679,36 +679,36 @@ namespace ZALDETIA.CallOldParadigm
             {
                 // Special order approval is changed only for an explicit Remove or Add; any other
                 // value leaves the quote as it is.
-                if (configurator.ForceQuoteSpecialOrderApproval == ZALDETIA.CommonLibrary.QuoteSpecialOrderApprovalChanges.Remove)
+                if (configurator.ForceQuoteSpecialOrderApproval == ZALDETIA.CommonLibrary.QuoteSpecialOrderApprovalChanges.No)
                 {
                     m_oQuote.SpecialOrderApproval = false;
                 }
-                else if (configurator.ForceQuoteSpecialOrderApproval == ZALDETIA.CommonLibrary.QuoteSpecialOrderApprovalChanges.Add)
+                else if (configurator.ForceQuoteSpecialOrderApproval == ZALDETIA.CommonLibrary.QuoteSpecialOrderApprovalChanges.Yes)
                 {
                     m_oQuote.SpecialOrderApproval = true;
                 }
             }
         }
 
-        private void UpdateStateAfterConfigurator(WeltaRia.IConfigurator configurator, bool checkForceQuoteSpecialOrderApproval)
+        private void UpdateStateAfterConfigurator(WeltaRia.IConfigurator configurator, bool checkForceQuoteSpecialOrderApproval = false)
         {
             sPerformanceData = configurator.PerformanceInfo;
             MergeTestCodes(configurator);
 
             if (checkForceQuoteSpecialOrderApproval && m_oQuote != null)
             {
-                if (configurator.ForceQuoteSpecialOrderApproval == ZALDETIA.CommonLibrary.QuoteSpecialOrderApprovalChanges.Remove)
+                if (configurator.ForceQuoteSpecialOrderApproval == ZALDETIA.CommonLibrary.QuoteSpecialOrderApprovalChanges.No)
                 {
                     m_oQuote.SpecialOrderApproval = false;
                 }
-                else if (configurator.ForceQuoteSpecialOrderApproval == ZALDETIA.CommonLibrary.QuoteSpecialOrderApprovalChanges.Add)
+                else if (configurator.ForceQuoteSpecialOrderApproval == ZALDETIA.CommonLibrary.QuoteSpecialOrderApprovalChanges.Yes)
                 {
                     m_oQuote.SpecialOrderApproval = true;
                 }
             }
         }
 
-        private CommonLibrary.ConfiguratorStruct ObtainConfiguratorStruct(CommonLibrary.ConfiguratorStruct currentVersion, bool useLatestPK, CommonLibrary.ConfiguratorClasses configuratorClassToLoad)
+        private CommonLibrary.ConfiguratorStruct ObtainConfiguratorStruct(CommonLibrary.ConfiguratorStruct currentVersion, bool useLatestPK, CommonLibrary.ConfiguratorClasses configuratorClassToLoad = CommonLibrary.ConfiguratorClasses.Primary)
         {
             // The struct is cloned so later changes to ClassToLoad never alter the caller's
             // version info or the shared map.
@@ -730,7 +730,7 @@ namespace ZALDETIA.CallOldParadigm
 
         private bool ValidData(CommonLibrary.Quotation.clsLineItemMaster oLIM)
         {
-            return ValidData(oLIM, ParadigmPlus.AssessmentModes.None);
+            return ValidData(oLIM, ParadigmPlus.AssessmentModes.No);
         }
 
         private bool ValidData(CommonLibrary.Quotation.clsLineItemMaster oLIM, WeltaRia.AssessmentModes ForAssessment)
@@ -741,7 +741,7 @@ namespace ZALDETIA.CallOldParadigm
             }
 
             // If there is an assessment and no configuration (regular or assessment), switch to pre configure
-            if (oLIM.HasAssessmentWithoutConfiguration() && ForAssessment == ParadigmPlus.AssessmentModes.None)
+            if (oLIM.HasAssessmentWithoutConfiguration() && ForAssessment == ParadigmPlus.AssessmentModes.No)
             {
                 ForAssessment = ParadigmPlus.AssessmentModes.PreConfigure;
             }
@@ -762,7 +762,7 @@ namespace ZALDETIA.CallOldParadigm
 
             // Only quotation configurators need unit configuration data; other types and unknown
             // versions are always treated as valid.
-            if (configurator != null && configurator.ConfiguratorType == (int)CommonLibrary.ConfiguratorTypes.Quotation)
+            if (configurator != null && configurator.ConfiguratorType == (int)CommonLibrary.ConfiguratorTypes.WindowAndDoor)
             {
                 bool hasNoConfigInfo;
                 if (ForAssessment.IsTrue())
@@ -825,7 +825,7 @@ namespace ZALDETIA.CallOldParadigm
         {
             var success = true;
             //If we're creating a service quote and the config setting is not set, do not get the latest unit configuration into the quote.
-            if (oLIM != null && m_oQuote != null && m_oQuote.ChildType == ChildQuoteTypes.Service && m_oAppConfig != null && m_oAppConfig.EditServiceLinesWithOriginalPK)
+            if (oLIM != null && m_oQuote != null && m_oQuote.ChildType == ChildQuoteTypes.ServiceOrder && m_oAppConfig != null && m_oAppConfig.EditServiceLinesWithOriginalPK)
             {
                 ZALDETIA.CommonLibrary.ConfiguratorStruct versionInfoForLatestPK = ObtainConfiguratorStruct(oCS, true, ConfiguratorClasses.Primary);
                 if (oLIM.ConfiguratorVersion != versionInfoForLatestPK.Version)
@@ -900,7 +900,7 @@ namespace ZALDETIA.CallOldParadigm
             {
                 SetupConfigurator(IConfigNoDom, IConfig, useSeparateAppDomainInterface, versionInfo, GetQuoteClientID(), false, false, false, true, oIM.UnitConfigLastModified, oIM.BrandID, oIM.IsDealerQuoteLine, false, dom != null, null, null, false, false, null, null, null, null);
 
-                success = IConfigNoDom.NewStockUnitLineItemMaster(ref oIM, ref HashCodes);
+                success = IConfigNoDom.NewStockUnitLineItemMaster(ref oIM, out HashCodes);
                 UpdateStateAfterConfigurator(IConfigNoDom, IConfig, false);
             }
             finally
@@ -927,7 +927,7 @@ namespace ZALDETIA.CallOldParadigm
             {
                 SetupConfigurator(IConfigNoDom, IConfig, useSeparateAppDomainInterface, versionInfo, GetQuoteClientID(), false, false, false, true, oIM.UnitConfigLastModified, oIM.BrandID, oIM.IsDealerQuoteLine, false, dom != null, PKVendorID, oIM, false, false, null, null, null, null);
 
-                success = IConfigNoDom.EditStockUnitLineItemMaster(ref oIM, ref HashCodes);
+                success = IConfigNoDom.EditStockUnitLineItemMaster(ref oIM, out HashCodes);
                 UpdateStateAfterConfigurator(IConfigNoDom, IConfig, false);
             }
             finally

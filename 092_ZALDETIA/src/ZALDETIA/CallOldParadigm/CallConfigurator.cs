@@ -185,7 +185,7 @@ namespace ZALDETIA.CallOldParadigm
                 // m_bUseLatestPK at the application setting.
                 if(m_bUseLatestPK &&
                     Quote != null &&
-                    Quote.ChildType == ChildQuoteTypes.ServiceQuote)
+                    Quote.ChildType == ChildQuoteTypes.ServiceOrder)
                 {
                     // A service quote keeps its original product key when the configuration says
                     // service lines are edited with the original key or service orders skip key
@@ -237,7 +237,7 @@ namespace ZALDETIA.CallOldParadigm
                 // Quote-derived values are read only when a quote is given. Otherwise the defaults
                 // from the private constructor remain: MinValue effective date, no screens, an
                 // empty ship ID and null preferences.
-                m_gClientShipID = this.GetQuoteClientShippingID(Quote);
+                m_gClientShipID = GetQuoteClientShippingID(Quote);
             }
         }
 
@@ -265,9 +265,9 @@ namespace ZALDETIA.CallOldParadigm
             oDA = null;
             icon = null;
             oUser = null;
-            BackEndType = ManufacturerMeasurementTypes.Standard;
-            UserType = ManufacturerMeasurementTypes.Standard;
-            FractionTolerance = MeasurementTypesFractionTolerance.SixtyFourths;
+            BackEndType = ManufacturerMeasurementTypes.Imperial;
+            UserType = ManufacturerMeasurementTypes.Imperial;
+            FractionTolerance = MeasurementTypesFractionTolerance.SixtyFour;
             AppName = string.Empty;
             oLDA = null;
             this.DataAccessMode = ConfiguratorDataAccessModes.Local;
@@ -388,7 +388,7 @@ namespace ZALDETIA.CallOldParadigm
             ref CommonLibrary.NameValue.NameIDList windowsets)
         {
             bool bSuccess = false;
-            ConfiguratorStruct cs = this.ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Window);
+            ConfiguratorStruct cs = this.ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             AppDomain cfg_domain;
             WeltaRia.IConfigurator oConfig;
             WeltaRia.IConfiguratorNoDomain oConfig2;
@@ -435,7 +435,7 @@ namespace ZALDETIA.CallOldParadigm
             ref PreferenceGroup attributes)
         {
             bool bSuccess = false;
-            ConfiguratorStruct cs = this.ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Window);
+            ConfiguratorStruct cs = this.ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             AppDomain cfg_domain;
             WeltaRia.IConfigurator oConfig;
             WeltaRia.IConfiguratorNoDomain oConfig2;
@@ -452,7 +452,8 @@ namespace ZALDETIA.CallOldParadigm
                     if (bSuccess)
                     {
                         // On failure the caller's attributes reference is left unchanged.
-                        attributes = PreferenceGroup.LoadSerialization(listxml);
+                        attributes = new PreferenceGroup();
+                        attributes.LoadSerialization(listxml);
                     }
                 }
                 else
@@ -584,7 +585,7 @@ namespace ZALDETIA.CallOldParadigm
 
                     bSuccess = oConfig2.NewLineItemMasterFromStandardSize(windowsetID, attributes, ref lim,
                                         ref widthDisplayName, ref heightDisplayName, 
-                                        ref nextWidthDisplayName, ref nextHeightDisplayName, ref GlobalChangeResults);
+                                        ref nextWidthDisplayName, ref nextHeightDisplayName, out GlobalChangeResults);
 
                     if (bSuccess)
                     {
@@ -638,7 +639,7 @@ namespace ZALDETIA.CallOldParadigm
                     this.SetupConfigurator(oConfig2, cs, GetQuoteClientID(), false, false, false, true, lim.UnitConfigLastModified,
                                            lim.BrandID, lim.IsDealerQuoteLine, false, null, lim, runNomenclature, false);
 
-                    bIsNew = oConfig2.NewLineItemMasterFromFrameSize(windowsetID, attributes, ref lim, ref frameWidth, ref frameHeight, ref GlobalChangeResults);
+                    bIsNew = oConfig2.NewLineItemMasterFromFrameSize(windowsetID, attributes, ref lim, ref frameWidth, ref frameHeight, out GlobalChangeResults);
 
                     if (bIsNew == true)
                     {
@@ -688,7 +689,7 @@ namespace ZALDETIA.CallOldParadigm
                     this.SetupConfigurator(oConfig2, cs, GetQuoteClientID(), false, false, false, true, lim.UnitConfigLastModified,
                                            lim.BrandID, lim.IsDealerQuoteLine, false, null, lim, false, false);
 
-                    bIsNew = oConfig2.NewLineItemMasterFromCustomDimension(windowsetID, attributes, ref lim, customDimensionAndAnswers, ref GlobalChangeResults);
+                    bIsNew = oConfig2.NewLineItemMasterFromCustomDimension(windowsetID, attributes, ref lim, customDimensionAndAnswers, out GlobalChangeResults);
                 }
 
                 UpdateStateAfterConfigurator(oConfig2, oConfig, false);
@@ -734,7 +735,7 @@ namespace ZALDETIA.CallOldParadigm
         {
             // errors is always a new dictionary, even when no configurator runs.
             errors = new Dictionary<string, PKConversionErrorLevels>();
-            var cs = this.ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Window);
+            var cs = this.ObtainConfiguratorStruct(oCS, m_bUseLatestPK, ConfiguratorClasses.Primary);
             AppDomain cfg_domain;
             WeltaRia.IConfigurator oConfig;
             WeltaRia.IConfiguratorNoDomain oConfig2; 
@@ -757,7 +758,7 @@ namespace ZALDETIA.CallOldParadigm
                     this.SetupConfigurator(oConfig2, cs, clientID, false, false, false, false, DateTime.Today,
                                            0, false, false, null);
 
-                    retLI = oConfig2.GetLineItemMasterFromXML(lineElem, ref errors);
+                    retLI = oConfig2.GetLineItemMasterFromXML(lineElem, out errors);
                 }
             }
             finally

@@ -257,7 +257,7 @@ namespace ZALDETIA.CallOldParadigm
             this.NomenclaturePKTestData = null;
             this.QuoteOpenProgressDialog = null;
             this.TouchQuoteParametersSerialized = string.Empty;
-            this.InAssessmentMode = AssessmentModes.None; // None means we are not in the simple assessment mode
+            this.InAssessmentMode = AssessmentModes.No; // None means we are not in the simple assessment mode
             this.TQUsesStandardCatalog = false;
             // -1 is the default here for "no nomenclature change requested".
             this.AssessmentNomenclatureID = -1;
@@ -482,8 +482,8 @@ namespace ZALDETIA.CallOldParadigm
             this.NomenclaturePKTestData = null;
             this.SelectedSectionID = Guid.Empty;
             this.SelectedSectionName = string.Empty;
-            this.SelectedSectionSpecialColumnType = AssessmentTQSpecialColumnType.NotASpecialColumn;
-            this.InAssessmentMode = AssessmentModes.None; // None means we are not in the simple assessment mode
+            this.SelectedSectionSpecialColumnType = AssessmentTQSpecialColumnType.None;
+            this.InAssessmentMode = AssessmentModes.No; // None means we are not in the simple assessment mode
         }
 
         /// <summary>

@@ -26,7 +26,7 @@ namespace ZALDETIA.CallOldParadigm
             ConfiguratorStruct oCS = this.m_oAppObject.LocalDataAccess.GetVersionInfo(this.m_oAppObject.VersionIDNoAppDomain);
             // The PK version files must exist before a configurator is created, or the build fails
             // with the second exception below.
-            if (this.m_oAppObject.LocalDataAccess.CheckForPKVersion(oCS.ConfiguratorID, oCS.PKVersion, false, true))
+            if (this.m_oAppObject.LocalDataAccess.CheckForPKVersion(oCS.ConfiguratorID, oCS.PKVersion, false, true, null))
             {
 
                 //This is a hack to pass in the additional data needed.

@@ -37,7 +37,7 @@ namespace ZALDETIA.CallOldParadigm
                 // The clone is taken only when an override exists and at least one kind is being
                 // removed. Otherwise ClonedOriginalLIM stays null and both "removed" flags stay
                 // false, so the restore calls never read it.
-                if (line.HasOverRiddenPrice())
+                if (line.HasOverRiddenPrice(false))
                 {
                     // The clone must be taken before either removal runs, because it is the only
                     // copy of the overridden prices used later for restoration.
@@ -78,7 +78,7 @@ namespace ZALDETIA.CallOldParadigm
                 List<ZALDETIA.CommonLibrary.Quotation.clsLineItem> servicesToAdd = new List<Quotation.clsLineItem>();
                 foreach (ZALDETIA.CommonLibrary.Quotation.clsLineItem service in this.ServiceLines)
                 {
-                    servicesToAdd.Add(service.SmartClone(false));
+                    servicesToAdd.Add(service.SmartClone(false, false));
                 }
 
                 updatedLine.RestoreServiceLines(servicesToAdd);

@@ -22,7 +22,7 @@ namespace ZALDETIA.CallOldParadigm
         public void Preload()
         {
             ConfiguratorStruct oCS = this.m_oAppObject.LocalDataAccess.GetVersionInfo(this.m_oAppObject.VersionIDNoAppDomain);
-            if (this.m_oAppObject.LocalDataAccess.CheckForPKVersion(oCS.ConfiguratorID, oCS.PKVersion, false, true))
+            if (this.m_oAppObject.LocalDataAccess.CheckForPKVersion(oCS.ConfiguratorID, oCS.PKVersion, false, true, null))
             {
                 //This is a hack to pass in the additional data needed.
                 CallConfigurator oCallConfigurator = new CallConfigurator(oCS, this.m_oAppObject, null, GetDummyQuote(), null);

@@ -15,5 +15,16 @@ namespace ZALDETIA.CommonLibrary
 
     public class ClientAddressToPKVendorClientAddressList : List<ClientAddressToPKVendorClientAddress>
     {
+        /// <summary>The link for that ship address, or null.</summary>
+        public ClientAddressToPKVendorClientAddress GetByShipAddress(Guid shipAddressID)
+        {
+            return Find(x => x.ShipAddressID == shipAddressID);
+        }
+
+        /// <summary>Drops the links of ship addresses the client no longer has (not among the given IDs).</summary>
+        public void Clear(List<Guid> currentShipAddressIDs)
+        {
+            RemoveAll(x => !currentShipAddressIDs.Contains(x.ShipAddressID));
+        }
     }
 }

@@ -16,6 +16,16 @@ namespace ZALDETIA.CommonLibrary
         ActiveOnly = ShowActive,
         ActiveClientsOnly = ShowActive,
         ActiveClients = ShowActive,
-        InactiveOnly = ShowInactive
+        InactiveOnly = ShowInactive,
+        filterCurrentCustomers = ShowActive,
+        // Names the administrative screens (214) use.
+        All = ShowAll, ALL = ShowAll, ShowAllClients = ShowAll, NoFilter = ShowAll,
+        Active = ShowActive, ShowActiveClients = ShowActive,
+        USER = 5,
+        Store = 6,
+        Client = 7,
+        ReportManagementEnabled = 8,
+        AssociatedOnly = 9,
+        ShowAllNormal = 10
     }
 }

@@ -13,6 +13,12 @@ namespace ZALDETIA.CommonLibrary
         {
         }
 
+        /// <summary>The client's data for that PK vendor, or null.</summary>
+        public ClientToPKVendorClientData GetByPKVendor(int pkVendorID)
+        {
+            return Find(x => x.PKVendorID == pkVendorID);
+        }
+
         /// <summary>
         /// The (so far empty) list of that client's PK vendor clients.
         /// </summary>

@@ -10,6 +10,8 @@ namespace ZALDETIA.CommonLibrary
         /// <summary>Only the hash codes of its unit configuration and drawing changed.</summary>
         UpdateHashCode,
         Change = UPDATE,
-        New = ADD, Insert = ADD, Update = UPDATE, Modified = UPDATE, Delete = DELETE
+        New = ADD, Insert = ADD, Update = UPDATE, Modified = UPDATE, Delete = DELETE,
+        // Named by 078 (CenterpointQuoteControls).
+        NewFavorite = 4, SaveFavorite, SaveFavoriteAdmin, EditFavorite, OverWiteFavorite, ViewFavorites
     }
 }

@@ -10,6 +10,8 @@ namespace ZALDETIA.CommonLibrary
         public Guid ConfiguratorID { get; set; }
         public int Version { get; set; }
         public string Comment { get; set; }
+        /// <summary>Whether the server has archived this version.</summary>
+        public bool Archived { get; set; }
     }
 
     public class PKVersionInfoList : List<PKVersionInfo>

@@ -6,12 +6,16 @@ namespace ZALDETIA.CommonLibrary
 {
     public class PresetDiscount
     {
+        public PresetDiscount()
+        {
+        }
+
         public PresetDiscount(Guid presetDiscountID)
         {
             PresetDiscountID = presetDiscountID;
         }
 
-        public Guid PresetDiscountID { get; }
+        public Guid PresetDiscountID { get; set; }
         public string PresetDiscountName { get; set; }
         public float DiscountPercent { get; set; }
     }

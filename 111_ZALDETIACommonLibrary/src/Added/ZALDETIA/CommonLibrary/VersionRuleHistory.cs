@@ -13,5 +13,9 @@ namespace ZALDETIA.CommonLibrary
         public System.DateTime ModifiedDate { get; set; }
         public VersionType RuleType { get; set; }
         public string UserName { get; set; }
+        // What 214's rule history screen shows.
+        public int RuleID { get; set; }
+        public CatalogVersionActionType Action { get; set; }
+        public string User { get; set; }
     }
 }

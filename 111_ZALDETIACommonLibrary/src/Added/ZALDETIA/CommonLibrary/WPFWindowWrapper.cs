@@ -9,6 +9,18 @@ namespace ZALDETIA.CommonLibrary
 {
     public class WPFWindowWrapper : Window
     {
+        /// <summary>The help file and topic the window's help opens (the windows set them when they open).</summary>
+        public string HelpFileName { get; set; }
+        public string HelpFileTopic { get; set; }
+
+        /// <summary>
+        /// Gives this window the icon (078's windows call it so).
+        /// </summary>
+        public void SetIconFromWinFormsIcon(Icon icon)
+        {
+            SetIconFromWinFormsIcon(this, icon);
+        }
+
         /// <summary>
         /// Gives the window the icon; a null icon leaves the window's own.
         /// </summary>

@@ -16,6 +16,14 @@ namespace ZALDETIA.CommonLibrary
             if (items != null)
                 AddRange(items);
         }
+        /// <summary>A copy to edit: new items with the same values, so the original list and its items stay as they are.</summary>
+        public WorkflowStatusList Clone()
+        {
+            WorkflowStatusList copy = new WorkflowStatusList();
+            foreach (WorkflowStatus status in this)
+                copy.Add(new WorkflowStatus { StatusID = status.StatusID, StatusName = status.StatusName, StatusType = status.StatusType, StatusOrder = status.StatusOrder });
+            return copy;
+        }
         public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<WorkflowStatus> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<WorkflowStatus>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
     }
 }

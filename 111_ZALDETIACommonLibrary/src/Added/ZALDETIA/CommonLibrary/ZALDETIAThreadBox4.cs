@@ -56,6 +56,8 @@ namespace ZALDETIA.CommonLibrary
             Close();
         }
 
+        public void TerminateWithoutDelegate() { m_oProgress.TerminateWithoutDelegate(); }
+
         public void CancelButtonEnable(bool Value) { m_oProgress.CancelButtonEnable(Value); }
 
         public void SetMin(int min) { m_oProgress.SetMin(min); }
@@ -65,6 +67,23 @@ namespace ZALDETIA.CommonLibrary
         public void SetCurrentValue(int value) { m_oProgress.SetCurrentValue(value); }
 
         public void SetLabelValue(string value) { m_oProgress.SetLabelValue(value); }
+
+        /// <summary>For work whose length is not known: the bar runs on its own (078's StatusThreadHelper).</summary>
+        public void SetProgressBarStyleToMarquee() { m_oProgress.SetProgressBarStyleToMarquee(); }
+
+        public bool ProgressBarVisible
+        {
+            get { return m_oProgress.Controls.Find("progBarProgress", true)[0].Visible; }
+            set { m_oProgress.Controls.Find("progBarProgress", true)[0].Visible = value; }
+        }
+
+        /// <summary>
+        /// Whether a busy animation is wanted; the dialog has none besides the marquee bar, so the flag is only kept.
+        /// </summary>
+        public bool AnimationVisible { get; set; }
+
+        /// <summary>Whether the dialog handles the worker's exceptions itself (its progress control says).</summary>
+        public bool HandlesExceptions => m_oProgress.HandlesExceptions;
     }
 
     /// <summary>

@@ -28,6 +28,12 @@ namespace ZALDETIA.CommonLibrary.ABTesting
             return tests;
         }
 
+        /// <summary>The binary form LoadBinarySerialization reads.</summary>
+        public byte[] GetBinarySerialization()
+        {
+            return WeltaRia.WebCommon.XmlPropertySerialization.GetBinarySerialization(new System.Collections.Generic.List<ABTestDefinition>(this));
+        }
+
         public void LoadBinarySerialization(byte[] data)
         {
             Clear();

@@ -47,6 +47,8 @@ namespace ZALDETIA.CommonLibrary.AdvancedSearch
 
         public Guid ID { get; set; }
         public string DisplayText { get; set; } = string.Empty;
+        /// <summary>The display format of the field's cells in a results grid (e.g. "d" for dates); empty for none.</summary>
+        public string ResultCellStyle { get; set; } = string.Empty;
         public string FieldName { get; set; } = string.Empty;
         public string Table { get; set; } = string.Empty;
         public string Value { get; set; } = string.Empty;

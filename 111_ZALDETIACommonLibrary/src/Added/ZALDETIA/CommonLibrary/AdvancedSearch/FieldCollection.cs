@@ -65,6 +65,14 @@ namespace ZALDETIA.CommonLibrary.AdvancedSearch
         }
 
         /// <summary>
+        /// The field with that ID; null if none.
+        /// </summary>
+        public Field GetField(System.Guid id)
+        {
+            return FieldsList.Find(f => f.ID == id);
+        }
+
+        /// <summary>
         /// Sets the value looked for in the field of that name; a field the collection lacks (a criterion the
         /// screens don't show, such as UpdatingProjectTree) is added as a hidden searchable one. False if it was added.
         /// </summary>

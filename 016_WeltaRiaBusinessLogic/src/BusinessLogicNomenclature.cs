@@ -1,0 +1,595 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using WeltaRia.Data;
+using ZALDETIA.CommonLibrary;
+using ZALDETIA.CommonLibrary.Quotation;
+using WeltaRia.CommonQAManagement;
+
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>
+    /// Nomenclature: a brand-neutral product description (the nomenclature, or assessment, window
+    /// group) whose answers map, through the brand's nomenclature mapping rules, onto the questions of
+    /// a brand's products. This class finds the rules for the answers given, applies them to a
+    /// configured window group, searches the brands for matching products, and compares a
+    /// configuration with its assessment.
+    /// </summary>
+    public static class BusinessLogicNomenclature
+    {
+        #region Questions and answers of a window group
+
+        /// <summary>Every window (sub-units included) of the group with each of its question groups and questions.</summary>
+        private static IEnumerable<Tuple<AWindow, QuestionGroup, Question>> EnumerateWindowQuestions(AWindowGroup windowGroup)
+        {
+            foreach (AWindow window in AllWindowsAndSubunits(windowGroup))
+            {
+                if (window.QuestionGroups == null) continue;
+                foreach (QuestionGroup group in window.QuestionGroups)
+                {
+                    foreach (Question question in group.Questions)
+                    {
+                        yield return Tuple.Create(window, group, question);
+                    }
+                }
+            }
+        }
+
+        private static WindowList AllWindowsAndSubunits(AWindowGroup windowGroup)
+        {
+            WindowList windows = new WindowList();
+            foreach (AWindowset windowset in windowGroup.WindowSets)
+            {
+                windows.AddRange(AllWindowsAndSubunits(windowset));
+            }
+            return windows;
+        }
+
+        private static WindowList AllWindowsAndSubunits(AWindowset windowset)
+        {
+            WindowList windows = new WindowList(windowset.Windows);
+            for (int i = 0; i < windows.Count; i++)
+            {
+                windows.AddRange(windows[i].SubUnits);
+            }
+            return windows;
+        }
+
+        /// <summary>The question and its current answer as a nomenclature question/answer pair.</summary>
+        public static QAPair CreateQAPairFromQuestion(QuestionGroup questionGroup, Question question)
+        {
+            Answer answer = question.CurrentAnswer;
+            QAPair pair = new QAPair(question.QuestionID, answer == null ? Guid.Empty : answer.ID);
+            if (questionGroup != null)
+            {
+                pair.GroupID = questionGroup.ID;
+                pair.GroupBackendName = questionGroup.BackendName;
+                pair.GroupOrder = questionGroup.GroupOrder;
+            }
+            pair.QuestionBackendName = question.BackendName;
+            pair.AnswerBackendName = answer == null ? null : answer.BackendName;
+            pair.QuestionOrder = question.QuestionOrder;
+            pair.QuestionLevel = QAPairQuestionLevel.Window;
+            return pair;
+        }
+
+        /// <summary>The answered questions of the nomenclature window group as pairs, once per question.</summary>
+        private static QAPairList GetAnsweredPairs(AWindowGroup nomenclatureWindowGroup)
+        {
+            QAPairList pairs = new QAPairList();
+            foreach (var item in EnumerateWindowQuestions(nomenclatureWindowGroup))
+            {
+                Question question = item.Item3;
+                if (question.CurrentAnswer != null && !question.IsNotAnswered(true) && !pairs.ContainsQuestionID(question.QuestionID))
+                {
+                    pairs.Add(CreateQAPairFromQuestion(item.Item2, question));
+                }
+            }
+            return pairs;
+        }
+
+        /// <summary>
+        /// The questions of the group the library puts in the given nomenclature question class
+        /// (all questions for NomenclatureQuestionClass.All or None).
+        /// </summary>
+        private static List<Tuple<QuestionGroup, Question>> ClassifyQuestions(AWindowGroup windowGroup, NomenclatureRoles role, NomenclatureQuestionClass questionClass)
+        {
+            List<Tuple<QuestionGroup, Question>> questions = new List<Tuple<QuestionGroup, Question>>();
+            foreach (var item in EnumerateWindowQuestions(windowGroup))
+            {
+                questions.Add(Tuple.Create(item.Item2, item.Item3));
+            }
+            if (questionClass == NomenclatureQuestionClass.All || questionClass == NomenclatureQuestionClass.None || windowGroup.LibraryObject == null)
+            {
+                return questions;
+            }
+            ClassifyNomenclatureQuestionsParams param = new ClassifyNomenclatureQuestionsParams(windowGroup, role, questionClass, questions, true);
+            windowGroup.LibraryObject.ClassifyNomenclatureQuestions(param);
+            return param.MatchingQuestions;
+        }
+
+        private static bool IsQuestionOfClass(Question question, AWindowGroup windowGroup, NomenclatureQuestionClass questionClass)
+        {
+            if (question == null) return false;
+            foreach (var item in ClassifyQuestions(windowGroup, NomenclatureRoles.None, questionClass))
+            {
+                if (item.Item2 == question) return true;
+            }
+            return false;
+        }
+
+        public static bool AssessmentQuestionIsProductSelection(Question question, AWindowGroup assessmentWindowGroup)
+        {
+            return IsQuestionOfClass(question, assessmentWindowGroup, NomenclatureQuestionClass.ProductSelectionRequired | NomenclatureQuestionClass.ProductSelectionOptional);
+        }
+
+        public static bool AssessmentQuestionIsApplied(Question question, AWindowGroup assessmentWindowGroup)
+        {
+            return IsQuestionOfClass(question, assessmentWindowGroup, NomenclatureQuestionClass.QuestionsToApply);
+        }
+
+        #endregion
+
+        #region Versions and mapping rules
+
+        /// <summary>
+        /// The ID of the brand's nomenclature version for the nomenclature product (windowset) the
+        /// window group describes; 0 when the brand maps none, or none for the role asked.
+        /// </summary>
+        private static int GetVersionID(IAppDataAccess dataAccess, AWindowGroup nomenclatureWindowGroup, NomenclatureRoles role)
+        {
+            if (dataAccess == null || nomenclatureWindowGroup == null || nomenclatureWindowGroup.WindowSets.Count == 0)
+            {
+                return 0;
+            }
+            NomenclatureVersion version = dataAccess.GetEffectiveNomenclatureVersion(nomenclatureWindowGroup.WindowSets[0].WSID);
+            if (version == null || (role != NomenclatureRoles.None && version.Role != role))
+            {
+                return 0;
+            }
+            return dataAccess.GetNomenclatureVersionID(version);
+        }
+
+        /// <summary>
+        /// For each answered nomenclature question of the class asked (only the given pairs when
+        /// onlyThesePairs is set), the brand's mapping rules for its answer; null when the brand has
+        /// no nomenclature version for the group.
+        /// </summary>
+        public static Dictionary<QAPair, NomenclatureMappingRuleList> GetSelectedAnswersToMappingRules(AWindowGroup nomenclatureWindowGroup, IAppDataAccess dataAccess,
+            QAPairList onlyThesePairs, NomenclatureRoles role, NomenclatureQuestionClass questionClass)
+        {
+            int versionID = GetVersionID(dataAccess, nomenclatureWindowGroup, role);
+            if (versionID <= 0)
+            {
+                return null;
+            }
+            Dictionary<QAPair, NomenclatureMappingRuleList> allRules = dataAccess.GetAllNomenclatureMappingRulesPerNomenclatureAnswer(versionID);
+            Dictionary<QAPair, NomenclatureMappingRuleList> selected = new Dictionary<QAPair, NomenclatureMappingRuleList>();
+            if (allRules == null)
+            {
+                return selected;
+            }
+
+            HashSet<Guid> classQuestionIDs = new HashSet<Guid>(ClassifyQuestions(nomenclatureWindowGroup, role, questionClass).Select(x => x.Item2.QuestionID));
+            foreach (QAPair pair in onlyThesePairs ?? GetAnsweredPairs(nomenclatureWindowGroup))
+            {
+                NomenclatureMappingRuleList rules;
+                if (classQuestionIDs.Contains(pair.QuestionID) && !selected.ContainsKey(pair) && allRules.TryGetValue(pair, out rules))
+                {
+                    selected.Add(pair, rules);
+                }
+            }
+            return selected;
+        }
+
+        /// <summary>
+        /// The nomenclature version and nomenclature product (windowset ID) that a configuration maps
+        /// back to, for the assessment's product; both 0 when there is none.
+        /// </summary>
+        public static void GetNomenclatureVersionAndWSIDForReverseMapping(AWindowGroup configuration, AWindowGroup assessment, int windowsetIndex, NomenclatureRoles role,
+            out int nomenclatureVersion, out int nomenclatureWSID)
+        {
+            nomenclatureVersion = 0;
+            nomenclatureWSID = 0;
+            if (configuration == null || assessment == null || assessment.WindowSets.Count == 0 || configuration.WindowSets.Count <= windowsetIndex)
+            {
+                return;
+            }
+            IAppDataAccess dataAccess = configuration.DataAccess as IAppDataAccess;
+            if (dataAccess == null) return;
+            NomenclatureVersion version = dataAccess.GetEffectiveNomenclatureVersion(assessment.WindowSets[0].WSID);
+            if (version == null || (role != NomenclatureRoles.None && version.Role != role))
+            {
+                return;
+            }
+            if (!dataAccess.DoesNomenclatureVersionsToWindowSetsContainWSID(dataAccess.GetNomenclatureVersionID(version), configuration.WindowSets[windowsetIndex].WSID))
+            {
+                return;
+            }
+            nomenclatureVersion = dataAccess.GetNomenclatureVersionID(version);
+            nomenclatureWSID = version.WindowSetID;
+        }
+
+        #endregion
+
+        #region Applying nomenclature to a configuration
+
+        /// <summary>
+        /// Applies the nomenclature group's answers to the configured group through the mapping
+        /// rules of its brand: each mapped window answer is set on every window (or sub-unit) of a
+        /// windowset the rule covers that asks that question, unless the question is locked (or,
+        /// with onlyUnansweredQuestions, already answered). Layout answers a windowset does not have
+        /// are listed in updateLayoutQuestions; with applyDimensions the nomenclature dimensions are
+        /// copied onto dimensions of the same kind. Answers no rule could apply come back in
+        /// failedAnswers, dimensions that could not be set in failedDimensions.
+        /// </summary>
+        public static void ApplyNomenclature(AWindowGroup nomenclatureWindowGroup, AWindowGroup configuredWindowGroup, bool onlyUnansweredQuestions,
+            out QAPairList failedAnswers, out DimensionList failedDimensions, out LimitationList limitations, ref UpdateLayoutQuestionList updateLayoutQuestions,
+            bool applyDimensions, Dictionary<QAPair, NomenclatureMappingRuleList> selectedAnswersToRules = null, IAppDataAccess dataAccess = null,
+            NomenclatureRoles role = NomenclatureRoles.None, QAPairList onlyThesePairs = null)
+        {
+            failedAnswers = new QAPairList();
+            failedDimensions = new DimensionList();
+            limitations = new LimitationList();
+
+            if (selectedAnswersToRules == null)
+            {
+                selectedAnswersToRules = GetSelectedAnswersToMappingRules(nomenclatureWindowGroup, dataAccess ?? configuredWindowGroup.DataAccess as IAppDataAccess,
+                    onlyThesePairs, role, NomenclatureQuestionClass.QuestionsToApply);
+            }
+
+            if (selectedAnswersToRules != null)
+            {
+                Applicator applicator = new Applicator(configuredWindowGroup);
+                foreach (KeyValuePair<QAPair, NomenclatureMappingRuleList> pair in selectedAnswersToRules)
+                {
+                    bool applied = false;
+                    bool anyRule = false;
+                    foreach (AWindowset windowset in configuredWindowGroup.WindowSets)
+                    {
+                        WindowList windows = AllWindowsAndSubunits(windowset);
+                        foreach (NomenclatureMappingRule rule in pair.Value.GetRulesForWindowSet(windowset.WSID, windowset.SeriesID))
+                        {
+                            if (!rule.HasAnyMappedAnswers()) continue;
+                            anyRule = true;
+                            applied |= ApplyWindowAnswers(rule, windows, applicator, onlyUnansweredQuestions);
+                            applied |= CollectLayoutAnswers(rule, windowset, ref updateLayoutQuestions);
+                        }
+                    }
+                    if (anyRule && !applied)
+                    {
+                        failedAnswers.Add(pair.Key);
+                    }
+                }
+            }
+
+            if (applyDimensions && nomenclatureWindowGroup.WindowSets.Count > 0)
+            {
+                foreach (Dimension source in nomenclatureWindowGroup.WindowSets[0].Dimensions)
+                {
+                    if (source.Value <= 0) continue;
+                    bool set = false;
+                    foreach (AWindowset windowset in configuredWindowGroup.WindowSets)
+                    {
+                        Dimension target = windowset.Dimensions.FindByType(source.MeasurementKind);
+                        if (target != null && !target.Locked)
+                        {
+                            windowset.TrackDimensionChange(target, source.Value, AnsweredBy.Application);
+                            set = true;
+                        }
+                    }
+                    if (!set)
+                    {
+                        failedDimensions.Add(source);
+                    }
+                }
+            }
+        }
+
+        private static bool ApplyWindowAnswers(NomenclatureMappingRule rule, WindowList windows, Applicator applicator, bool onlyUnansweredQuestions)
+        {
+            bool applied = false;
+            if (rule.WindowAnswers == null) return false;
+            foreach (QAPair windowAnswer in rule.WindowAnswers)
+            {
+                foreach (AWindow window in windows)
+                {
+                    QuestionGroup group;
+                    Question question;
+                    Answer answer;
+                    if (window.QuestionGroups == null || !windowAnswer.FindInList(window.QuestionGroups, out group, out question, out answer) || answer == null)
+                    {
+                        continue;
+                    }
+                    if (question.Locked || (onlyUnansweredQuestions && !question.IsNotAnswered(true)))
+                    {
+                        continue;
+                    }
+                    if (question.CurrentAnswer != null && question.CurrentAnswer.ID == answer.ID)
+                    {
+                        applied = true;
+                        continue;
+                    }
+                    applied |= applicator.ApplyQuestionToWindow(group, question, answer.ID, window, AnsweredBy.Application);
+                }
+            }
+            return applied;
+        }
+
+        private static bool CollectLayoutAnswers(NomenclatureMappingRule rule, AWindowset windowset, ref UpdateLayoutQuestionList updateLayoutQuestions)
+        {
+            if (rule.LayoutAnswers == null || rule.LayoutAnswers.Count == 0 || rule.MatchesLayoutQuestions(windowset))
+            {
+                return rule.LayoutAnswers != null && rule.LayoutAnswers.Count > 0;
+            }
+            foreach (QAPair layoutAnswer in rule.LayoutAnswers)
+            {
+                foreach (Question question in windowset.LayoutQuestions)
+                {
+                    if (question.QuestionID != layoutAnswer.QuestionID && question.BackendName != layoutAnswer.QuestionBackendName) continue;
+                    foreach (Answer answer in question.Answers)
+                    {
+                        if (answer.ID == layoutAnswer.AnswerID || answer.BackendName == layoutAnswer.AnswerBackendName)
+                        {
+                            if (updateLayoutQuestions == null) updateLayoutQuestions = new UpdateLayoutQuestionList();
+                            updateLayoutQuestions.Add(new UpdateLayoutQuestion(question, answer));
+                            break;
+                        }
+                    }
+                }
+            }
+            return true;
+        }
+
+        /// <summary>
+        /// True when some windowset of the configuration has a rule, for the assessment's answers,
+        /// with layout answers the windowset's layout does not match.
+        /// </summary>
+        public static bool HasLayoutQuestionMismatches(AWindowGroup configuredWindowGroup, AWindowGroup assessmentWindowGroup)
+        {
+            Dictionary<QAPair, NomenclatureMappingRuleList> selected = GetSelectedAnswersToMappingRules(assessmentWindowGroup, configuredWindowGroup.DataAccess as IAppDataAccess,
+                null, NomenclatureRoles.None, NomenclatureQuestionClass.All);
+            if (selected == null) return false;
+            foreach (AWindowset windowset in configuredWindowGroup.WindowSets)
+            {
+                foreach (NomenclatureMappingRuleList rules in selected.Values)
+                {
+                    foreach (NomenclatureMappingRule rule in rules.GetRulesForWindowSet(windowset.WSID, windowset.SeriesID))
+                    {
+                        if (rule.HasMappedAnswers(QAPairQuestionLevel.Layout) && !rule.MatchesLayoutQuestions(windowset))
+                        {
+                            return true;
+                        }
+                    }
+                }
+            }
+            return false;
+        }
+
+        #endregion
+
+        #region Comparing a configuration with its assessment
+
+        /// <summary>True when the rule's window answers are the current answers on the windows.</summary>
+        private static bool RuleHolds(NomenclatureMappingRule rule, WindowList windows)
+        {
+            if (rule.WindowAnswers == null || rule.WindowAnswers.Count == 0) return false;
+            foreach (QAPair windowAnswer in rule.WindowAnswers)
+            {
+                bool holds = false;
+                foreach (AWindow window in windows)
+                {
+                    QuestionGroup group;
+                    Question question;
+                    Answer answer;
+                    if (window.QuestionGroups != null && windowAnswer.FindInList(window.QuestionGroups, out group, out question, out answer) &&
+                        answer != null && question.CurrentAnswer != null && question.CurrentAnswer.ID == answer.ID)
+                    {
+                        holds = true;
+                        break;
+                    }
+                }
+                if (!holds) return false;
+            }
+            return true;
+        }
+
+        /// <summary>
+        /// The assessment questions whose answers the configuration does not carry: those with
+        /// window-answer rules for the configured windowsets of which none holds on its windows.
+        /// </summary>
+        public static AssessmentMismatchQuestionList DetermineAssessmentQAndAMismatches(AWindowGroup configuration, AWindowGroup assessment)
+        {
+            AssessmentMismatchQuestionList mismatches = new AssessmentMismatchQuestionList();
+            if (configuration == null || assessment == null) return mismatches;
+            Dictionary<QAPair, NomenclatureMappingRuleList> selected = GetSelectedAnswersToMappingRules(assessment, configuration.DataAccess as IAppDataAccess,
+                null, NomenclatureRoles.None, NomenclatureQuestionClass.QuestionsToApply);
+            if (selected == null) return mismatches;
+
+            foreach (KeyValuePair<QAPair, NomenclatureMappingRuleList> pair in selected)
+            {
+                bool anyRule = false;
+                bool holds = false;
+                foreach (AWindowset windowset in configuration.WindowSets)
+                {
+                    WindowList windows = AllWindowsAndSubunits(windowset);
+                    foreach (NomenclatureMappingRule rule in pair.Value.GetRulesForWindowSet(windowset.WSID, windowset.SeriesID))
+                    {
+                        if (!rule.HasMappedAnswers(QAPairQuestionLevel.Window)) continue;
+                        anyRule = true;
+                        holds |= RuleHolds(rule, windows);
+                    }
+                }
+                if (anyRule && !holds)
+                {
+                    mismatches.Add(new AssessmentMismatchQuestion(AssessmentMismatchQuestion.AssessmentMismatchTypes.Question, pair.Key.QuestionID, pair.Key.QuestionBackendName));
+                }
+            }
+            return mismatches;
+        }
+
+        /// <summary>
+        /// Marks the configuration's questions against the assessment: a question a rule for the
+        /// assessment's answers maps matches when its answer is the mapped one and does not match
+        /// otherwise.
+        /// </summary>
+        public static void FlagMatchesAssessment(AWindowGroup windowGroup, AWindowGroup assessmentWindowGroup, List<QuestionSectionInformation> sections)
+        {
+            Dictionary<QAPair, NomenclatureMappingRuleList> selected = GetSelectedAnswersToMappingRules(assessmentWindowGroup, windowGroup.DataAccess as IAppDataAccess,
+                null, NomenclatureRoles.None, NomenclatureQuestionClass.QuestionsToApply);
+            if (selected == null) return;
+
+            Dictionary<Guid, HashSet<Guid>> mappedAnswersPerQuestion = new Dictionary<Guid, HashSet<Guid>>();
+            foreach (AWindowset windowset in windowGroup.WindowSets)
+            {
+                foreach (NomenclatureMappingRuleList rules in selected.Values)
+                {
+                    foreach (NomenclatureMappingRule rule in rules.GetRulesForWindowSet(windowset.WSID, windowset.SeriesID))
+                    {
+                        if (rule.WindowAnswers == null) continue;
+                        foreach (QAPair windowAnswer in rule.WindowAnswers)
+                        {
+                            HashSet<Guid> answers;
+                            if (!mappedAnswersPerQuestion.TryGetValue(windowAnswer.QuestionID, out answers))
+                            {
+                                answers = new HashSet<Guid>();
+                                mappedAnswersPerQuestion[windowAnswer.QuestionID] = answers;
+                            }
+                            answers.Add(windowAnswer.AnswerID);
+                        }
+                    }
+                }
+            }
+
+            foreach (QuestionInformation question in QuestionSectionInformation.EnumerateQuestions(sections))
+            {
+                HashSet<Guid> answers;
+                if (question.Question == null || !mappedAnswersPerQuestion.TryGetValue(question.Question.QuestionID, out answers))
+                {
+                    continue;
+                }
+                bool matches = question.Question.CurrentAnswer != null && answers.Contains(question.Question.CurrentAnswer.ID);
+                question.MatchesPreference = matches;
+                question.DoesNotMatchPreference = !matches;
+            }
+        }
+
+        /// <summary>
+        /// Maps a configuration back onto its assessment: for each rule of the nomenclature version
+        /// whose window answers hold on the configuration, the rule's nomenclature answer is set on
+        /// the assessment (only on unanswered questions with onlyUnansweredQuestions, only the given
+        /// pairs when onlyThesePairs is set). unmappedInputs lists, by question backend name, the
+        /// answer backend names of nomenclature questions no holding rule answered.
+        /// </summary>
+        public static void UpdateSpecificNomenclatureVersionWindowGroup(AWindowGroup configuration, AWindowGroup assessment, QAPairList onlyThesePairs, int nomenclatureWSID,
+            int nomenclatureVersion, bool onlyUnansweredQuestions, out Dictionary<string, string[]> unmappedInputs, NomenclatureRoles role)
+        {
+            unmappedInputs = new Dictionary<string, string[]>();
+            IAppDataAccess dataAccess = configuration.DataAccess as IAppDataAccess;
+            if (dataAccess == null || assessment == null || assessment.WindowSets.Count == 0 || assessment.WindowSets[0].WSID != nomenclatureWSID)
+            {
+                return;
+            }
+            NomenclatureMappingRuleList rules = dataAccess.GetAllNomenclatureMappingRules(nomenclatureVersion);
+            if (rules == null) return;
+
+            Applicator applicator = new Applicator(assessment);
+            WindowList assessmentWindows = AllWindowsAndSubunits(assessment);
+            HashSet<Guid> answeredQuestions = new HashSet<Guid>();
+            Dictionary<string, List<string>> candidates = new Dictionary<string, List<string>>();
+
+            foreach (AWindowset windowset in configuration.WindowSets)
+            {
+                WindowList windows = AllWindowsAndSubunits(windowset);
+                foreach (NomenclatureMappingRule rule in rules.GetRulesForWindowSet(windowset.WSID, windowset.SeriesID))
+                {
+                    QAPair nomenclatureAnswer = rule.NomenclatureAnswer;
+                    if (nomenclatureAnswer == null || (onlyThesePairs != null && !onlyThesePairs.ContainsQuestionID(nomenclatureAnswer.QuestionID)))
+                    {
+                        continue;
+                    }
+                    string questionName = nomenclatureAnswer.QuestionBackendName ?? nomenclatureAnswer.QuestionID.ToString();
+                    if (!RuleHolds(rule, windows))
+                    {
+                        List<string> names;
+                        if (!candidates.TryGetValue(questionName, out names))
+                        {
+                            names = new List<string>();
+                            candidates[questionName] = names;
+                        }
+                        names.Add(nomenclatureAnswer.AnswerBackendName);
+                        continue;
+                    }
+                    foreach (AWindow window in assessmentWindows)
+                    {
+                        QuestionGroup group;
+                        Question question;
+                        Answer answer;
+                        if (window.QuestionGroups == null || !nomenclatureAnswer.FindInList(window.QuestionGroups, out group, out question, out answer) || answer == null)
+                        {
+                            continue;
+                        }
+                        if (onlyUnansweredQuestions && !question.IsNotAnswered(true)) continue;
+                        applicator.ApplyQuestionToWindow(group, question, answer.ID, window, AnsweredBy.Application);
+                        answeredQuestions.Add(question.QuestionID);
+                    }
+                    candidates.Remove(questionName);
+                    answeredQuestions.Add(nomenclatureAnswer.QuestionID);
+                }
+            }
+
+            foreach (KeyValuePair<string, List<string>> candidate in candidates)
+            {
+                unmappedInputs[candidate.Key] = candidate.Value.ToArray();
+            }
+        }
+
+        #endregion
+
+        #region Product search
+
+        /// <summary>
+        /// The products of each product selection brand (or of the one brand asked, for a brandID of
+        /// 0 or more) that the nomenclature group's answers find, through each brand's version for
+        /// the role; with productSearchQuestionsOnly only the questions the library classes as
+        /// product search questions are searched on.
+        /// </summary>
+        public static NomenclatureSearchResultList GetNomenclatureSearchResults(MultiBrandDataAccess allDataAccess, AWindowGroup nomenclatureWindowGroup, int brandID,
+            bool productSearchQuestionsOnly, NomenclatureRoles role)
+        {
+            NomenclatureSearchResultList results = new NomenclatureSearchResultList();
+            if (allDataAccess == null || nomenclatureWindowGroup == null) return results;
+
+            QAPairList criteria = GetAnsweredPairs(nomenclatureWindowGroup);
+            if (productSearchQuestionsOnly)
+            {
+                HashSet<Guid> searchQuestionIDs = new HashSet<Guid>(ClassifyQuestions(nomenclatureWindowGroup, role, NomenclatureQuestionClass.ProductSearch).Select(x => x.Item2.QuestionID));
+                criteria = new QAPairList(criteria.Where(x => searchQuestionIDs.Contains(x.QuestionID)));
+            }
+
+            foreach (IAppDataAccess dataAccess in allDataAccess.ProductSelectionBrands)
+            {
+                if (brandID >= 0 && dataAccess.CurrentBrandID != brandID) continue;
+                int versionID = GetVersionID(dataAccess, nomenclatureWindowGroup, role);
+                if (versionID <= 0) continue;
+                NomenclatureSearchResultList brandResults = dataAccess.RunNomenclatureSearch(versionID, criteria);
+                if (brandResults == null) continue;
+                foreach (NomenclatureSearchResult result in brandResults)
+                {
+                    if (result.BrandID == 0) result.BrandID = dataAccess.CurrentBrandID;
+                    results.Add(result);
+                }
+            }
+            return results;
+        }
+
+        /// <summary>The product selection brands' IDs in a random order (a fresh order each call).</summary>
+        public static List<int> GetRandomizedBrandOrder(MultiBrandDataAccess allDataAccess)
+        {
+            Random random = new Random();
+            return allDataAccess.ProductSelectionBrands.Select(x => x.CurrentBrandID).OrderBy(x => random.Next()).ToList();
+        }
+
+        #endregion
+    }
+}

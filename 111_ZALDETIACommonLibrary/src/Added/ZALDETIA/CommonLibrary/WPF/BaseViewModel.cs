@@ -1,0 +1,16 @@
+// BaseViewModel: missing from the first commit; written from its callers (214, 132, 031 view models): the base of a
+// WPF view model, which tells bound views that a property changed.
+using System.ComponentModel;
+
+namespace ZALDETIA.CommonLibrary.WPF
+{
+    public abstract class BaseViewModel : INotifyPropertyChanged
+    {
+        public event PropertyChangedEventHandler PropertyChanged;
+
+        protected void OnPropertyChanged(string propertyName)
+        {
+            PropertyChanged?.Invoke(this, new PropertyChangedEventArgs(propertyName));
+        }
+    }
+}
