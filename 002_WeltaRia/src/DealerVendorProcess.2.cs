@@ -31,7 +31,9 @@ namespace WeltaRia
 		TemplateChanges,
 		SaveQuote,
 		LEADTIMEGRAB = LeadTimeQuote,
-		EDITLINECOPYACROSSQUOTE = CopyLineAcrossQuotes
+		EDITLINECOPYACROSSQUOTE = CopyLineAcrossQuotes,
+        // Named by 009 (VendorRemoteHost): the client actions a vendor host asks of the quoting client.
+        CreateNewQuote = NewQuote, Delete = 18, UpdateAvailability, UpdateAutomap, UpdateTimeStampOnly, ReservationStatus, ApproveReservation, EditQuoteNoLoad, SaveQuoteAsTemplate, LogOff, Refresh, MarkDirty, MarkClean
 	}
 	/// <summary>
 	/// Hooks for bringing a process to the front and for requesting a pricing-preference refresh.

@@ -137,7 +137,10 @@ namespace WeltaRia.WebCommon
 		ok = Success,
 		BadSessionTicket = 53,
 		Warning = 54,
-		NoPOGenerated = 55
+		NoPOGenerated = 55,
+		ErrorServerDataNeedsRefreshServerSideOnly = 56,
+	    // Members the business logic names (appended).
+	    SuccessNoErrors = Success
 	}
 
     /// <summary>
@@ -351,7 +354,9 @@ namespace WeltaRia.WebCommon
         None = NOT_DEFINED,
         NoMarkup = NoMarkUp, NotSet = NOT_DEFINED,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        ClientDefault = 8, Installation, SupplyOnly, TwoStepCompanyDefault, TwoStepCompanyMarginSpecific, TwoStepCompanyMarkupSpecific
+        ClientDefault = 8, Installation, SupplyOnly, TwoStepCompanyDefault, TwoStepCompanyMarginSpecific, TwoStepCompanyMarkupSpecific,
+        // Named by 078 (CenterpointQuoteControls).
+        Margin = 14
     }
 
     public enum TwoStepCompanyMarkupPriceTypes

@@ -48,7 +48,9 @@ namespace ZALDETIA.CustomContactSearch
         ProjectSameAsCustomer = 9,
         InstallAtCopyFromShipping = 10,
         InstallAtAddChange = 11,
-        InstallAtEdit = 12
+        InstallAtEdit = 12,
+        // Named by 078 (CenterpointQuoteControls).
+        GetCustomerContacts = 13, ViewAndSelectCustomer, SearchForCustomer, AddNew, ViewAndSelectProjectOwner, SearchForProjectOwner, AddProjectOwner, customProjectOwnerInstallAtExists
     }
 
     public static class CustomContactSearchHelper

@@ -602,7 +602,7 @@ namespace ZALDETIA.IDataAccess
     /// <param name="categoryName">Optional installation category name to filter the search on.</param>
     /// <remarks>Call this method with false to load charges for categories after specific categories have been selected.</remarks>
     public abstract ZALDETIA.CommonLibrary.InstallationChargeList GetInstallationChargesAll(int licenseID, bool useLicenseFiltering, Guid? clientID, string chargeName);
-    public abstract ZALDETIA.CommonLibrary.InstallationCategoryList GetInstallationCategories(bool loadCharges, int licenseID, bool useLicenseFiltering, Guid? clientID, string categoryName);
+    public abstract ZALDETIA.CommonLibrary.InstallationCategoryList GetInstallationCategories(bool loadCharges, int licenseID, bool useLicenseFiltering, Guid? clientID = null, string categoryName = null);
     public abstract void InstallationCategoriesDelete(ZALDETIA.CommonLibrary.InstallationCategoryList deletedCategories);
     public abstract void SaveInstallationCategoryList(ZALDETIA.CommonLibrary.InstallationCategoryList installCategories);
     public abstract void DeleteInstallationCharges(ZALDETIA.CommonLibrary.InstallationChargeList deletedCharges);

@@ -122,7 +122,8 @@ namespace ZALDETIA.IDataAccess
         LockedByOther = LockedByAnotherUser,
         NotSpecified = NoReasonGiven,
         LockedInDatabaseAndForProcessing = 18,
-        Locked = 19
+        Locked = 19,
+        UploadInProgress = 20
     } // End of enum LockReason
 
     /// <summary>
@@ -172,7 +173,9 @@ namespace ZALDETIA.IDataAccess
         /// <summary>
         /// Represents a lock an a message queue message from WebCalnoVio (MWM to CPASI Com and V, CP API Backend)
         /// </summary>
-        WebCalnoVioApiMessageQueueMessage = 503
+        WebCalnoVioApiMessageQueueMessage = 503,
+        // Members the business logic names (appended).
+        Installation_Charge_Groups = 504
     }
     #endregion
 

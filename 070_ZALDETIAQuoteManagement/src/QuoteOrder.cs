@@ -72,7 +72,7 @@ namespace ZALDETIA.QuoteManagement
 				// quote without them; the loop above empties QuotePayments and the one below
 				// restores them in the same order. If DoOrder throws, the catch skips the restore
 				// and the payments stay only in the local list.
-				dah_oRDARC = m_oAppObject.RemoteDataAccess.DoOrder(m_oQuote, out dah_sXMLMessage, dah_alHashCodes, Guid.Empty, m_oAppObject.User.Manufacturer);
+				dah_oRDARC = m_oAppObject.RemoteDataAccess.DoOrder(m_oQuote, ref dah_sXMLMessage, dah_alHashCodes, Guid.Empty, m_oAppObject.User.Manufacturer);
 
 				if (string.IsNullOrEmpty(m_oQuote.QuoteNumber))
 				{
@@ -111,7 +111,7 @@ namespace ZALDETIA.QuoteManagement
 			{
 				if (iCountdown.HasValue)
 				{
-					ZALDETIATimedMessageBox.Show(strReturnMessage, strReturnCaption, MessageBoxButtons.OK, ZALDETIATimedButton.Ok, iCountdown.Value);
+					ZALDETIATimedMessageBox.Show(strReturnMessage, strReturnCaption, MessageBoxButtons.OK, ZALDETIATimedButton.OK, iCountdown.Value);
 				}
 				else
 				{
@@ -137,18 +137,18 @@ namespace ZALDETIA.QuoteManagement
 
 			bool blnDisplayOrderReturnMessage = true;
 
-			if (oQuote.Cancled == CanceledStatus.TRUE)
+			if (oQuote.Cancled == CanceledStatus.True)
 			{
 				strCaption = QuoteManagementResources.Strings.CancelingQuote;
 				strLogTo = QuoteManagementResources.Strings.Cancel;
 			}
-			else if (oQuote.ChildType == ChildQuoteTypes.RETURN)
+			else if (oQuote.ChildType == ChildQuoteTypes.Return)
 			{
 				strCaption = QuoteManagementResources.Strings.SubmittingTheReturn;
 				strLogTo = QuoteManagementResources.Strings.Return;
 				blnDisplayOrderReturnMessage = false;
 			}
-			else if (oQuote.ChildType == ChildQuoteTypes.CREDIT)
+			else if (oQuote.ChildType == ChildQuoteTypes.Credit)
 			{
 				strCaption = QuoteManagementResources.Strings.SubmittingTheCredit;
 				strLogTo = QuoteManagementResources.Strings.Credit;
@@ -222,7 +222,7 @@ namespace ZALDETIA.QuoteManagement
 					// Order
 					if (AddPerformanceDataStatic.AddPerformanceDataObject != null)
 					{
-						AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(dNow, DateTime.Now, TimedInfoOperation.OrderConfigsInQuote, false, ConfiguratorTypes.Undefined, false);
+						AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(dNow, DateTime.Now, TimedInfoOperation.OrderConfigsInQuote, false, ConfiguratorTypes.undefined, false);
 					}
 
 					// Interpret the resulting message.
@@ -410,12 +410,12 @@ namespace ZALDETIA.QuoteManagement
 				if (m_oAppObject.User.Manufacturer)
 				{
 					dah_alHashCodes = new LineItemMasterHashCodeList();
-					dah_oRDARC = m_oAppObject.RemoteDataAccess.DoGetHashCodesForLineItemMasters(out dah_alHashCodes, m_oAppObject.User.MachineID, m_oAppObject.User.UserID, m_oQuote.QuotationID);
+					dah_oRDARC = m_oAppObject.RemoteDataAccess.DoGetHashCodesForLineItemMasters(ref dah_alHashCodes, m_oAppObject.User.MachineID, m_oAppObject.User.UserID, m_oQuote.QuotationID);
 				}
 				else
 				{
 					DateTime dtServerQuoteTimeStamp = DateTime.MinValue;
-					ReturnCodes oReturn = m_oAppObject.RemoteDataAccess.GetQuoteLastUpdated(m_oQuote.QuotationID, out dtServerQuoteTimeStamp);
+					ReturnCodes oReturn = m_oAppObject.RemoteDataAccess.GetQuoteLastUpdated(m_oQuote.QuotationID, ref dtServerQuoteTimeStamp);
 
 					if (oReturn == ReturnCodes.Success)
 					{
@@ -456,7 +456,7 @@ namespace ZALDETIA.QuoteManagement
 									//One of the objects was no longer valid.  Lets get all of the new 
 									//hash codes and return the message so the upload works.
 									dah_alHashCodes = new LineItemMasterHashCodeList();
-									dah_oRDARC = m_oAppObject.RemoteDataAccess.DoGetHashCodesForLineItemMasters(out dah_alHashCodes, m_oAppObject.User.MachineID, m_oAppObject.User.UserID, m_oQuote.QuotationID); ;
+									dah_oRDARC = m_oAppObject.RemoteDataAccess.DoGetHashCodesForLineItemMasters(ref dah_alHashCodes, m_oAppObject.User.MachineID, m_oAppObject.User.UserID, m_oQuote.QuotationID); ;
 								}
 								else
 								{

@@ -607,7 +607,7 @@ namespace ZALDETIA.QuoteManagement
                             }
 
                             oRet = m_oAppObject.RemoteDataAccess.ValidLineItemMasterIDS(m_oQuote.QuotationID, 
-                                                                                        li, ref lineItemsInSync);
+                                                                                        li, out lineItemsInSync);
                             if (oRet == ReturnCodes.Success)
                             {
                                 if (lineItemsInSync)

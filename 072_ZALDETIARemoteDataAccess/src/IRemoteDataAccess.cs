@@ -156,7 +156,7 @@ namespace ZALDETIA.RemoteDataAccess
         ReturnCodes GetDealerVendorPOData(bool GeneratePOs, Guid QuoteID, ref DealerVendorPOList DealerPOs);
         ReturnCodes GetDeferredConversionData(ref DeferredConversionDataList deferredConversionData);
         ReturnCodes GetFaxDataType(out FaxDataTypes FaxDataType);
-        ReturnCodes GetInstallationCategories(ref InstallationCategoryList List, bool loadCharges, int licenseID, bool useLicenseFiltering, List<Guid> clientIDFilters, string categoryName);
+        ReturnCodes GetInstallationCategories(ref InstallationCategoryList List, bool loadCharges, int licenseID, bool useLicenseFiltering, List<Guid> clientIDFilters = null, string categoryName = null);
         ReturnCodes GetInstallationChargesAll(ref InstallationChargeList installCharges, int licenseID, bool useLicenseFiltering, Guid? clientID, string chargeName);
         DateTime GetLastMsgOfTheDayUpdated(Guid UserID);
         ReturnCodes GetLeadTimeCodes(out LeadTimeCodeList leadTimeCodeList);

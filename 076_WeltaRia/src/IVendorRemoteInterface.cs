@@ -23,7 +23,9 @@ namespace WeltaRia
         UpdatePOData,
         CopyLineAcrossQuotes,
         TemplateChanges,
-        SaveQuote
+        SaveQuote,
+        // Named by 009 (VendorRemoteHost).
+        Delete, UpdateAvailability, UpdateAutomap, UpdateTimeStamp, ReservationStatus, ApproveReservation, EditQuoteNoLoad, SaveQuoteAsTemplate, ProcessMessagesForQuote, LogOff, Refresh, MarkDirty, MarkClean
     }
 
     public delegate void OnQuoteClosed(string QuoteXML);

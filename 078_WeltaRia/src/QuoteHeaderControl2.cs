@@ -881,7 +881,7 @@ namespace WeltaRia
 				}
 				else
 				{
-					SetProjectOwner(new NameValue.NameGUID());
+					SetProjectOwner(new ZALDETIA.CommonLibrary.NameValue.NameGUID());
 				}
 			}
 
@@ -1916,7 +1916,7 @@ namespace WeltaRia
 			}
 		}
 
-		private void CustomValidate(CenterpointQuoteControls.CustomUI.CustomValidateSaveEventParameters param)
+		private void CustomValidate(ZALDETIA.CenterpointQuoteControls.CustomUI.CustomValidateSaveEventParameters param)
 		{
 			this.m_alCustomQuoteHeaderErrors = param.Errors;
 		}
@@ -1926,7 +1926,7 @@ namespace WeltaRia
 			ZALDETIA.CustomUIFramework.ABootstrapper customUIFramework = this.m_oProgrammingPoints.GetCustomUIFrameworkInstance();
 			if (customUIFramework != null)
 			{
-				this.m_oRegionWrapper = customUIFramework.LoadCustomRegion(this.panelCustomerContact, "CustomContactDataModule", new CenterpointQuoteControls.CustomUI.CustomContactDataParameters() { AppObject = this.oAppObject });
+				this.m_oRegionWrapper = customUIFramework.LoadCustomRegion(this.panelCustomerContact, "CustomContactDataModule", new ZALDETIA.CenterpointQuoteControls.CustomUI.CustomContactDataParameters() { AppObject = this.oAppObject });
 				if (this.m_oRegionWrapper != null)
 				{
 					foreach (Control c in this.panelCustomerContact.Controls)
@@ -1937,9 +1937,9 @@ namespace WeltaRia
 						}
 					}
 
-					this.m_oRegionWrapper.RegionEventAggregator.GetEvent<CenterpointQuoteControls.CustomUI.CustomSetQuoteDirtyEvent>().Subscribe(delegate(object args) { this.SetQuoteDirty(); });
-					this.m_oRegionWrapper.RegionEventAggregator.GetEvent<CenterpointQuoteControls.CustomUI.CustomeValidateSaveEvent>().Subscribe(delegate(CenterpointQuoteControls.CustomUI.CustomValidateSaveEventParameters args) { this.CustomValidate(args); });
-					this.m_oRegionWrapper.RegionEventAggregator.GetEvent<CenterpointQuoteControls.CustomUI.CustomPricingEvent>().Subscribe(delegate(CenterpointQuoteControls.CustomUI.CustomPricingEventParameters args) { this.CustomPricing(args); });
+					this.m_oRegionWrapper.RegionEventAggregator.GetEvent<ZALDETIA.CenterpointQuoteControls.CustomUI.CustomSetQuoteDirtyEvent>().Subscribe(delegate(object args) { this.SetQuoteDirty(); });
+					this.m_oRegionWrapper.RegionEventAggregator.GetEvent<ZALDETIA.CenterpointQuoteControls.CustomUI.CustomeValidateSaveEvent>().Subscribe(delegate(ZALDETIA.CenterpointQuoteControls.CustomUI.CustomValidateSaveEventParameters args) { this.CustomValidate(args); });
+					this.m_oRegionWrapper.RegionEventAggregator.GetEvent<ZALDETIA.CenterpointQuoteControls.CustomUI.CustomPricingEvent>().Subscribe(delegate(ZALDETIA.CenterpointQuoteControls.CustomUI.CustomPricingEventParameters args) { this.CustomPricing(args); });
 				}
 
 				this.m_oCustomRegionPanelWrapper = customUIFramework.LoadCustomRegion(this.panelCustomRegion, "QuoteHeaderControl2_SoldToTab_PanelCustomRegion", null);
@@ -1950,7 +1950,7 @@ namespace WeltaRia
 		/// Runs the custom pricing programming point and refreshes the lines
 		/// </summary>
 		/// <param name="param">required by the event signature</param>
-		private void CustomPricing(CenterpointQuoteControls.CustomUI.CustomPricingEventParameters param)
+		private void CustomPricing(ZALDETIA.CenterpointQuoteControls.CustomUI.CustomPricingEventParameters param)
 		{
 			if (param.DoCustomPricing)
 			{
@@ -2693,7 +2693,7 @@ namespace WeltaRia
 				}
 				else if (oAppObject.NetworkIsAvailable)
 				{
-					WebCommon.ReturnCodes retval = oAppObject.RemoteDataAccess.GetContact(contactID, ref ccInfo);
+					WebCommon.ReturnCodes retval = oAppObject.RemoteDataAccess.GetContact(contactID, out ccInfo);
 
 					if (retval != WebCommon.ReturnCodes.SUCCESS && showErrors == true)
 					{
@@ -3085,7 +3085,7 @@ namespace WeltaRia
 					// Otherwise the earlier discount list is restored onto the quote.
 					if (m_oPreviousBrandDiscounts.Count == 0 && moQuote.clientinfo.ShipBrandDiscounts.Count > 0)
 					{
-						foreach (NameValue.clsNamefValue bd in moQuote.clientinfo.ShipBrandDiscounts)
+						foreach (ZALDETIA.CommonLibrary.NameValue.clsNamefValue bd in moQuote.clientinfo.ShipBrandDiscounts)
 						{
 							bd.Value = -101;
 						}

@@ -416,7 +416,7 @@ namespace WeltaRia
                     item.SubItems.Add(oEntry.UserName);
                     item.SubItems.Add(m_oQuoteHistoryLookupCache.GetMachineName(oEntry.MachineID));
                     // BEGIN UI compressivity changes
-                    if (oEntry.HistoryAction == HistoryAction.Renumber)
+                    if (oEntry.HistoryAction == HistoryAction.ReNumber)
                     {
                         item.SubItems.Add("Renumber");
                     }
@@ -499,7 +499,7 @@ namespace WeltaRia
                     item.SubItems.Add(oEntry.UserName);
                     item.SubItems.Add(m_oQuoteHistoryLookupCache.GetMachineName(oEntry.MachineID));
                     // BEGIN UI compressivity changes
-                    if (oEntry.HistoryAction == HistoryAction.Renumber)
+                    if (oEntry.HistoryAction == HistoryAction.ReNumber)
                     {
                         item.SubItems.Add("Renumber");
                     }

@@ -15,7 +15,7 @@ using WeltaRia.ProgrammingPoints;
 using WeltaRia.SpecialOrder;
 using ZALDETIA.WorkflowProject;
 using TenTec.Windows.iGridLib;
-using WorkflowProjectResource;
+using ZALDETIA.WorkflowProject.WorkflowProjectResource;
 
 namespace WeltaRia
 {

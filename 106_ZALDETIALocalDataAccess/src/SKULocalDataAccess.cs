@@ -24,6 +24,9 @@ namespace ZALDETIA.LocalDataAccess
         private DataProviderType m_eDBType;
         private string m_sConnectionString;
 
+        /// <summary>The server's data access, which the stock unit screens hand over with the local database.</summary>
+        public ZALDETIA.RemoteDataAccess.IRemoteDataAccess RemoteDataAccess { get; set; }
+
         /// <summary>
         /// The stock units are read from the folder's local database (centerpoint.sdf, .db3 or .mdb), once they are asked for.
         /// </summary>

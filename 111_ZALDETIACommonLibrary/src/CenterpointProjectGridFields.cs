@@ -12,6 +12,9 @@ namespace ZALDETIA.CommonLibrary
         PONumber,
         QuoteStatus,
         CreationDate,
-        LastModified
+        LastModified,
+        // Named by 009 (the project grid): the same fields under their names there, then new ones.
+        QUOTE_QuoteStatus = QuoteStatus, Status = QuoteStatus, CustomerPO = PONumber, LastUpdatedOn = LastModified,
+        BookDate = 10, CustomField1, CustomField2
     }
 }

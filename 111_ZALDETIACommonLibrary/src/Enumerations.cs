@@ -230,7 +230,8 @@ namespace ZALDETIA.CommonLibrary
         Unset = 27,
         Windows = 28,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        ProceedIfNotOrdered = 29, ServiceSubmission
+        ProceedIfNotOrdered = 29, ServiceSubmission,
+        HOLD_AND_SERVICE_ONLY = 31
     }
 
     public enum TransactionStatuses
@@ -302,7 +303,12 @@ namespace ZALDETIA.CommonLibrary
         Custom = 17, GenerateFinalDrawings, Order, StartFabrication,
         QuoteStatus = SetQuoteStatus,
         CustomProccess = CustomProcess,
-        Email = 21, SQL = 22, Tasklist = 23, CreateStartEngineeringFolder = 24, Main = 25, CustomProcessStart = 26
+        Email = 21, SQL = 22, Tasklist = 23, CreateStartEngineeringFolder = 24, Main = 25, CustomProcessStart = 26,
+        // Named by 219 (the workflow screens).
+        CustomTask = CustomProcessTask, EngineeringProcess = StartEngineering,
+        Authorized_Exception = 27, Discount_Eligibility_RFH_Retail_Size = 28, Exceptional_Discount = 29, External_Task = 30,
+        Generic_Discount = 31, Internal_External_Task = 32, Loyalty_Discount = 33, Milestone = 34, Placeholder = 35,
+        Regular_Discount = 36, Regular_Task = 37
     }
 
     /// <summary>
@@ -339,7 +345,8 @@ namespace ZALDETIA.CommonLibrary
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         Client = 15,
         // Named by 078 (CenterpointQuoteControls).
-        QuoteTool = 16
+        QuoteTool = 16,
+        SERVICE_DEALER = 17
     }
 
     public enum UserInfoTabEnum
@@ -453,7 +460,7 @@ namespace ZALDETIA.CommonLibrary
         /// Numbered by position, so AfterEngineering is 4.
         /// </summary>
         AfterEngineering, // Used only by "Engineering" Task Types.
-        Approval = 5, PDFOutput = 6, AnyTime = 7
+        Approval = 5, PDFOutput = 6, AnyTime = 7, Never = 8, When_Appropriate = 9
     }
 
     public enum TrainingStatus
@@ -499,7 +506,9 @@ namespace ZALDETIA.CommonLibrary
         Yes,
         No,
         // Named by 078 (CenterpointQuoteControls).
-        True = Yes, False = No
+        True = Yes, False = No,
+        // Named by 233's pricing global changes (the customer/dealer IS taxable: exempt is No).
+        Exempt = No, Taxable = Yes
     }
 
     public enum TaxCalculationTypes
@@ -523,7 +532,9 @@ namespace ZALDETIA.CommonLibrary
         CustomerTax2,
         DealerTax1,
         DealerTax2,
-        CustomerTax1Rate = CustomerTax1, CustomerTax2Rate = CustomerTax2, DealerTax1Percent = DealerTax1, DealerTax2Percent = DealerTax2
+        CustomerTax1Rate = CustomerTax1, CustomerTax2Rate = CustomerTax2, DealerTax1Percent = DealerTax1, DealerTax2Percent = DealerTax2,
+        // The quote's Tax1 to Tax4: customer taxes 1 and 2, dealer taxes 1 and 2 (Pricing.UpdateTaxes takes no other field).
+        Tax1 = CustomerTax1, Tax2 = CustomerTax2, Tax3 = DealerTax1, Tax4 = DealerTax2
     }
 
     /// <summary>

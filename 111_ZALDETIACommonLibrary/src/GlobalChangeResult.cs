@@ -39,6 +39,8 @@ namespace ZALDETIA.CommonLibrary
         SuccessfulChangeToQuestionObject = 31,
         UnableToApplyBecausePreviousQuestionIsNone = 32,
         UnableToFindRequestedValue = 33,
-        UnableToTranslationResult = 34
+        UnableToTranslationResult = 34,
+        // 233's result for a line the change cannot apply to (shown as the line's status, then dropped).
+        NoResultAffects = 35
     }
 }

@@ -8,6 +8,27 @@ namespace ZALDETIA.CommonLibrary
 {
     public static class ImageHelpers
     {
+        /// <summary>
+        /// A fingerprint of a picture (a logo) for telling whether it changed: the MD5 of its
+        /// stored bytes, in hex; empty for none. GetHashCode(Image) fingerprints the bytes the picture
+        /// is stored as (UI.ImageHelpers.GetImage).
+        /// </summary>
+        public static string GetHashCode(byte[] imageData)
+        {
+            if (imageData == null || imageData.Length == 0) return string.Empty;
+            using (System.Security.Cryptography.MD5 md5 = System.Security.Cryptography.MD5.Create())
+            {
+                return BitConverter.ToString(md5.ComputeHash(imageData)).Replace("-", string.Empty);
+            }
+        }
+
+        public static string GetHashCode(Image image)
+        {
+            byte[] data;
+            if (image == null || !UI.ImageHelpers.GetImage(image, out data)) return string.Empty;
+            return GetHashCode(data);
+        }
+
         public static Bitmap CreateFixedSizeImage(Image image, int width, int height, Color backColor)
         {
             Bitmap result = new Bitmap(width, height);

@@ -1009,7 +1009,9 @@ namespace ZALDETIA.CommonLibrary
 		TaskDoneEarlier,
 		TaskBecomesUnreachable,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
-		BufferDaysChange = 6, Completed
+		BufferDaysChange = 6, Completed,
+		// Named by 219 (the workflow screens).
+		DeadlineChange = 8, EffortChange = 9, EndDateChanged = 10, None = 11, Slip = 12, StartDateChanged = 13
 	}
 
 	/// <summary>
@@ -1393,7 +1395,9 @@ namespace ZALDETIA.CommonLibrary
 		Cash = 0,
 		CreditCard,
 		Check,
-		Finance = 4
+		Finance = 4,
+		// Named by 078 (CenterpointQuoteControls).
+		Not_Entered = None, Credit_Card = CreditCard
 	}
 
 	public enum PaymentTypes
@@ -1462,7 +1466,11 @@ namespace ZALDETIA.CommonLibrary
 		ReasonCode,
 		DealerMarkup,
 		// Named by 078 (CenterpointQuoteControls).
-		DealerPriceOverride = 6
+		DealerPriceOverride = 6,
+		// 233's name for the reason code override (the discount of the chosen reason code).
+		Code = ReasonCode,
+		// Named by 152's helpers (ZALDETIA.HelperClasses).
+		Replace = 7
 	}
 
 	public enum PricingDisplayLocations
@@ -1617,7 +1625,9 @@ namespace ZALDETIA.CommonLibrary
 		/// </summary>
 		QuoteNumber = 1, //SearchByQuoteNumber
 		IntegrationID = 2, //SearchByExternalQuoteNumber
-		Both = 3	//SearchByQuoteNumberAndExternalQuoteNumber
+		Both = 3,	//SearchByQuoteNumberAndExternalQuoteNumber
+		// Named by 009 (FormQuickFind: its quote and order panels search by quote number and by external number).
+		Quote = QuoteNumber, Order = IntegrationID
 	}
 
 	public enum QuoteAttachmentAccessScope
@@ -1801,7 +1811,9 @@ namespace ZALDETIA.CommonLibrary
 		Finished,
 		NoLongerValid,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
-		Critical = 6
+		Critical = 6,
+		// Named by 219 (the workflow screens).
+		Canceled = 7, Completed = 8
 	}
 
 	public enum QuoteTaskSortOptions
@@ -1836,7 +1848,11 @@ namespace ZALDETIA.CommonLibrary
 		// The quote statuses a task's e-mail can be sent on.
 		Added = 13, Checked = 14, Unchecked = 15, Created = 16, Deleted = 17,
 		// Named by 078 (CenterpointQuoteControls).
-		AssignedForEng = 18, BeingRevised
+		AssignedForEng = 18, BeingRevised,
+		// Named by 219 (the workflow screens).
+		Accepted = 20, InProgress = 21, NotStartedActive = 22,
+		// Named by 006 (special order screens).
+		Ready = 23, Waiting = 24
 	}
 
 	public enum QuoteWFInfoSortOptions

@@ -10,6 +10,10 @@ namespace ZALDETIA.CommonLibrary
         [DllImport("user32.dll")]
         public static extern bool IsWindowEnabled(IntPtr hWnd);
 
+        /// <summary>A window's style bits (nIndex GWL_STYLE = -16, GWL_EXSTYLE = -20).</summary>
+        [DllImport("user32.dll")]
+        public static extern int GetWindowLong(IntPtr hWnd, int nIndex);
+
         [DllImport("user32.dll")]
         public static extern bool EnableWindow(IntPtr hWnd, bool bEnable);
 
@@ -80,6 +84,18 @@ namespace ZALDETIA.CommonLibrary
         {
             foreach (System.Windows.Forms.DataGridViewColumn column in grid.Columns)
                 column.Width = (int)Math.Round(column.Width * factor.Width);
+        }
+
+        /// <summary>
+        /// Scales the splitter distance, laid out for 96 DPI, to the screen's DPI: a form's own scaling leaves it alone.
+        /// </summary>
+        public static void ScaleSplitContainer(System.Windows.Forms.SplitContainer splitContainer)
+        {
+            using (System.Drawing.Graphics graphics = splitContainer.CreateGraphics())
+            {
+                float factor = (splitContainer.Orientation == System.Windows.Forms.Orientation.Vertical ? graphics.DpiX : graphics.DpiY) / 96f;
+                splitContainer.SplitterDistance = (int)Math.Round(splitContainer.SplitterDistance * factor);
+            }
         }
 
         /// <summary>A height laid out for 96 DPI, at the form's scaling factor.</summary>
@@ -198,6 +214,28 @@ namespace ZALDETIA.CommonLibrary
                 textBlock.FontSize, System.Windows.Media.Brushes.Black);
             if (text.Width <= textBlock.ActualWidth)
                 e.Handled = true;
+        }
+
+        [DllImport("user32.dll", EntryPoint = "GetWindowLong")]
+        private static extern int GetWindowLongNative(IntPtr hWnd, int nIndex);
+
+        [DllImport("user32.dll", EntryPoint = "SetWindowLong")]
+        private static extern int SetWindowLongNative(IntPtr hWnd, int nIndex, int dwNewLong);
+
+        /// <summary>Turns the window's minimize and maximize boxes on or off (its style); nothing where Windows' call is missing.</summary>
+        public static void SetWindowAllowMinimizeMaximize(IntPtr hWnd, bool allowMinimize, bool allowMaximize)
+        {
+            const int GWL_STYLE = -16, WS_MAXIMIZEBOX = 0x10000, WS_MINIMIZEBOX = 0x20000;
+            try
+            {
+                int style = GetWindowLongNative(hWnd, GWL_STYLE);
+                style = allowMinimize ? style | WS_MINIMIZEBOX : style & ~WS_MINIMIZEBOX;
+                style = allowMaximize ? style | WS_MAXIMIZEBOX : style & ~WS_MAXIMIZEBOX;
+                SetWindowLongNative(hWnd, GWL_STYLE, style);
+            }
+            catch (Exception ex) when (ex is DllNotFoundException || ex is EntryPointNotFoundException)
+            {
+            }
         }
 
         /// <summary>Closes the touch keyboard that DisplayTouchKeyboard started.</summary>

@@ -37,6 +37,8 @@ namespace ZALDETIA.CommonLibrary
         api = 27,
         config = 28,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        ServiceContext = 29
+        ServiceContext = 29,
+        // Named by 078 (CenterpointQuoteControls).
+        EZOrder = 30
     }
 }

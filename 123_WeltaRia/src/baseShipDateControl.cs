@@ -7,6 +7,7 @@ using System.Xml;
 using DorroTo.ZALDETIACalendarControl;
 using WeltaRia.ProgrammingPoints;
 using System.Drawing;
+using HelperClasses = ZALDETIA.HelperClasses;
 
 
 namespace WeltaRia

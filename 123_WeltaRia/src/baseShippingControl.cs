@@ -19,6 +19,7 @@ using ZALDETIA.CallOldParadigm;
 using ZALDETIA.ApplicationConfiguration;
 using User = ZALDETIA.User;
 using ApplicationObject = ZALDETIA.ApplicationObject;
+using CallOldParadigm = ZALDETIA.CallOldParadigm;
 
 namespace WeltaRia
 {

@@ -124,15 +124,15 @@ namespace WeltaRia.UI
 						winstatus.UpdateRow(i, oStandard.Name + " : Processing...", 1);
 
 						//create a new window group
-						WeltaRia.UI.AWindowGroup aWndGroup = (WeltaRia.UI.AWindowGroup) oDA.GetWindowGroup();
+						WeltaRia.AWindowGroup aWndGroup = (WeltaRia.AWindowGroup) oDA.GetWindowGroup();
 						// A fresh WindowGroup is used whenever the data access returns none.
 						if(aWndGroup == null)
 						{
-							aWndGroup = new WeltaRia.UI.WindowGroup(oDA, null);
+							aWndGroup = new WeltaRia.WindowGroup(oDA, null);
 						}
 
 						//init a window set
-						WeltaRia.UI.AWindowset aWndSet = null;
+						WeltaRia.AWindowset aWndSet = null;
 
 						//check if we are applying a window set
 						//standard to an existing window set
@@ -142,7 +142,7 @@ namespace WeltaRia.UI
 							if(oStandard.standardType == StandardTypes.NewWindow)
 							{
 								//create a new window set
-								aWndSet = (WeltaRia.UI.AWindowset) oDA.GetWindowSet(iWSID, false);
+								aWndSet = (WeltaRia.AWindowset) oDA.GetWindowSet(iWSID, false);
 								// Every branch loads the same window set (iWSID), so each preview
 								// starts from that set rather than from the previous standard's
 								// result.
@@ -161,7 +161,7 @@ namespace WeltaRia.UI
 							else
 							{
 								//create a new window set
-								aWndSet = (WeltaRia.UI.AWindowset) oDA.GetWindowSet(iWSID, false);
+								aWndSet = (WeltaRia.AWindowset) oDA.GetWindowSet(iWSID, false);
 								aWndSet.DataAccess = oDA;
 								//add the window set to the window group
 								aWndGroup.WindowSets.Add(aWndSet);
@@ -184,7 +184,7 @@ namespace WeltaRia.UI
 						else
 						{
 							//create a new window set
-							aWndSet = (WeltaRia.UI.AWindowset) oDA.GetWindowSet(iWSID, false);
+							aWndSet = (WeltaRia.AWindowset) oDA.GetWindowSet(iWSID, false);
 							aWndSet.DataAccess = oDA;
 							//add the window set to the window group
 							aWndGroup.WindowSets.Add(aWndSet);
@@ -199,7 +199,7 @@ namespace WeltaRia.UI
 							aWndSet.NumberHigh = 1;
 
 							//add a new window to the window set
-							WeltaRia.UI.AWindow aWnd = (WeltaRia.UI.AWindow) oDA.GetWindow(iWID, aWndSet );
+							WeltaRia.AWindow aWnd = (WeltaRia.AWindow) oDA.GetWindow(iWID, aWndSet );
 							aWndSet.WindowsGrid.AddWindow( new GridPosition(0, 0), aWnd);
 
 							//apply a standard to the window

@@ -7,6 +7,8 @@ using System.Windows.Interop;
 
 namespace WeltaRia.UI
 {
+  // The WPF window (the enclosing WeltaRia namespace has a Window class of its own).
+  using Window = System.Windows.Window;
   public partial class InfoLinkViewerForm : Form
   {
     private HelpProvider hpHelpProvider;

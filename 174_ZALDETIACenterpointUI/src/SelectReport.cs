@@ -16,6 +16,9 @@ using WeltaRia.WebCommon;
 
 namespace ZALDETIA.CenterpointUI
 {
+	// WeltaRia.WebCommon has a Report class too: the report lists here hold the common library's.
+	using Report = ZALDETIA.CommonLibrary.Report;
+
     /// <summary>
     /// A form that allows the user to select which report to print, fax or sign.
     /// </summary>

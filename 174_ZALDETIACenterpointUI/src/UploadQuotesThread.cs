@@ -756,7 +756,7 @@ namespace ZALDETIA.CenterpointUI
         /// <param name="numberOfRowsToProcessInListView">the number of rows in the listView that will be processed</param>
         private void ProcessQuotes(int numberOfRowsToProcessInListView)
         {
-            PreConditionHelper.ArgumentIsOutOfRange(numberOfRowsToProcessInListView, "numberOfRowsToProcessInListView", 0);
+            PreConditionHelper.ArgumentIsOutOfRange(numberOfRowsToProcessInListView, "numberOfRowsToProcessInListView", 0, null);
 
             // One lock ID serves the whole batch. Each UnlockQuote must pass the same ID that
             // LockQuoteExclusive took.
@@ -869,7 +869,7 @@ namespace ZALDETIA.CenterpointUI
                         string OrderError = null;
                         string OrderWarnings = null;
                         int? ErrorLineNumber = null;
-                        mbRetVal = quoteOrder.DoOrder(quotation, true, ref OrderError, ref OrderWarnings, ref ErrorLineNumber);
+                        mbRetVal = quoteOrder.DoOrder(quotation, true, out OrderError, out OrderWarnings, out ErrorLineNumber);
                         if (mbRetVal)
                         {
                             // The duplicate PO check runs only after a successful order, when a PO
@@ -918,7 +918,7 @@ namespace ZALDETIA.CenterpointUI
                         // Clean_ClientOnly only when caching is on and the cache save fails.
                         if (m_oAppObject.AppConfig.RunInRetailMode && m_oAppObject.AppConfig.AllowDataCaching && m_oAppObject.LocalDataAccess.QuoteCacheOptions.Enabled)
                         {
-                            if (!m_oAppObject.LocalDataAccess.SaveQuoteToCache(quotation))
+                            if (!m_oAppObject.LocalDataAccess.SaveQuoteToCache(quotation, false))
                                 cQuoteDirtyBit = LocalQuoteDirtyBit.Clean_ClientOnly;
                         }
 
@@ -1060,7 +1060,7 @@ namespace ZALDETIA.CenterpointUI
                         string OrderError = null;
                         string OrderWarnings = null;
                         int? ErrorLineNumber = null;
-                        mbRetVal = quoteOrder.DoOrder(quotation, true, ref OrderError, ref OrderWarnings, ref ErrorLineNumber);
+                        mbRetVal = quoteOrder.DoOrder(quotation, true, out OrderError, out OrderWarnings, out ErrorLineNumber);
                         if (mbRetVal)
                         {
                             if (!string.IsNullOrEmpty(quotation.PONumber) &&
@@ -1099,7 +1099,7 @@ namespace ZALDETIA.CenterpointUI
                         LocalQuoteDirtyBit cQuoteDirtyBit = LocalQuoteDirtyBit.Clean_ClientAndServer;
                         if (m_oAppObject.AppConfig.RunInRetailMode && m_oAppObject.AppConfig.AllowDataCaching && m_oAppObject.LocalDataAccess.QuoteCacheOptions.Enabled )
                         {
-                            if (!m_oAppObject.LocalDataAccess.SaveQuoteToCache(quotation))
+                            if (!m_oAppObject.LocalDataAccess.SaveQuoteToCache(quotation, false))
                                 cQuoteDirtyBit = LocalQuoteDirtyBit.Clean_ClientOnly;
                         }
 

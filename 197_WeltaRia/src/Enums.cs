@@ -40,7 +40,9 @@ namespace WeltaRia
         ProductDefault = 25,
         QuestionDefault = 26,
         ReconstructWindowGroup = 27,
-        UserSelection = 28
+        UserSelection = 28,
+        // 165's name for a question nobody answered.
+        NotAnswered = UnAnswered
     }
 
     public enum AssemblyTypes
@@ -1196,7 +1198,9 @@ namespace WeltaRia
         GroupStandards = DimensionBased,
         // Members the business logic names (appended).
         WindowGroupStandard = 2,
-        windowset = 3
+        windowset = 3,
+        // Named by 165's standard images generator.
+        NewWindow = 4
     }
 
     public enum StandardWindowLocations

@@ -9,7 +9,6 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonUI;
 using TenTec.Windows.iGridLib;
 
 #endregion

@@ -12,7 +12,6 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.AdministrativeUI.Properties;
 using TenTec.Windows.iGridLib;
 
 #endregion
@@ -334,7 +333,7 @@ namespace ZALDETIA.AdministrativeUI
             // Add Custom Groups.
             if (m_bShowCustomGroups)
             {
-                ClientGroupingForAdminList customGroupings = m_oRDASQL.GetAllClientGroupings(false, false, true);
+                ClientGroupingForAdminList customGroupings = m_oRDASQL.GetAllClientGroupings(false, false, true, 0);
 
                 // Runs backwards so Remove does not skip entries. Keeps custom groups whose
                 // GroupHierarchyID matches the chosen hierarchy, with None matching 0.

@@ -10,7 +10,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.User;
-using ZALDETIA.CommonUI;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.WebCommon;
 

@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.ApplicationObject;
 using System.Collections.Generic;
-using ZALDETIA.GeneralUI.Tools;
 using ZALDETIA.AdministrativeUI.Properties;
 
 namespace ZALDETIA.AdministrativeUI

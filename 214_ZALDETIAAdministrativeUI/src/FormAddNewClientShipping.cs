@@ -12,7 +12,6 @@ using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.CustomUIFramework;
 using ZALDETIA.CustomUIFramework.Regions;
-using ZALDETIA.CustomUIFramework.Trace;
 using ZALDETIA.AdministrativeUI.CustomUI;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.WebCommon;

@@ -8,7 +8,6 @@ namespace ZALDETIA.AdministrativeUI
 
     using ZALDETIA.ApplicationObject;
     using ZALDETIA.CommonLibrary;
-    using ZALDETIA.IRemoteDataAccess;
 
     #endregion
 

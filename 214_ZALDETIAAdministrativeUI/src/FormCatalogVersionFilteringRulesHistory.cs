@@ -172,7 +172,7 @@ namespace ZALDETIA.AdministrativeUI
             {
                 // Tag holds the VersionRuleHistory assigned in LoadHistory.
                 VersionRuleHistory md = (VersionRuleHistory)grdHistorys.SelectedRows[0].Tag;
-                int id = md.HistoryID;
+                int id = Convert.ToInt32(md.HistoryID);
                 string sDetails = m_oAppObject.RemoteDataAccessSQL.LoadBrandVersionRuleDetails(id);
                 // Every occurrence of the MaxValueForSmallDate date, written as MM/dd/yyyy in the
                 // invariant culture, is removed from the details text. That date in any other

@@ -8,10 +8,8 @@ using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.CentralizedProductFiltering;
-using ZALDETIA.UserManagementRevised.UserManagementCommonLibrary;
 
 using ZALDETIA.AdministrativeUI.AdministrativeUIresources;
-using ZALDETIA.CommonUI;
 
 using TenTec.Windows.iGridLib;
 

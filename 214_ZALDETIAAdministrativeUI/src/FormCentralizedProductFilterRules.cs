@@ -5,7 +5,6 @@ using System.Xml.XPath;
 
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.WebServicesCommon;
 
 namespace ZALDETIA.AdministrativeUI
 {

@@ -79,8 +79,8 @@ namespace ZALDETIA.AdministrativeUI
 
             // Data access fills all three lists, and they are sorted straight after. Each list
             // must therefore come back non-null, even when it holds no books.
-            m_RDA.GetClientPriceBooks(m_gClientID, ref m_oClientAssociatedPriceBooks,
-                ref m_oClientRestrictedPriceBooks, ref m_oPriceBooksAssociatedWithAllClients);
+            m_RDA.GetClientPriceBooks(m_gClientID, out m_oClientAssociatedPriceBooks,
+                out m_oClientRestrictedPriceBooks, out m_oPriceBooksAssociatedWithAllClients);
 
             // Sort, just to be anal.
             m_oClientAssociatedPriceBooks.Sort();

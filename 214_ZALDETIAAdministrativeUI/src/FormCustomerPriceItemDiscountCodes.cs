@@ -6,7 +6,6 @@ using System.Windows.Forms;
 using ZALDETIA.AdministrativeUI.AdministrativeUIresources;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonUI;
 
 
 namespace ZALDETIA.AdministrativeUI

@@ -10,7 +10,6 @@ using System.Text.RegularExpressions;
 using ZALDETIA.AdministrativeUI.AdministrativeUIresources;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.DataAccess;
 using WeltaRia.ProgrammingPoints;
 
 

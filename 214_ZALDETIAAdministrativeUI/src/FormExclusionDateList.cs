@@ -172,7 +172,7 @@ namespace ZALDETIA.AdministrativeUI
         int iRetVal;
         // The same call serves both add and update. Add passes -1 as the ID, and edit passes the
         // selected item's ID.
-        iRetVal = oAppObject.RemoteDataAccessSQL.AddExclusionDate(frmEx.ExcludedDate, -1);
+        oAppObject.RemoteDataAccessSQL.AddExclusionDate(frmEx.ExcludedDate, -1);
         this.LoadDates();
       }
     }
@@ -186,7 +186,7 @@ namespace ZALDETIA.AdministrativeUI
         {
           int iRetVal;
           // The cast holds because LoadDates adds only ExcludedDates items.
-          iRetVal = oAppObject.RemoteDataAccessSQL.DeleteExclusionDate(((ExcludedDates)listItems.SelectedItem).ID);
+          oAppObject.RemoteDataAccessSQL.DeleteExclusionDate(((ExcludedDates)listItems.SelectedItem).ID);
           this.LoadDates();
         }
       }
@@ -202,7 +202,7 @@ namespace ZALDETIA.AdministrativeUI
         if  (res == DialogResult.OK)
         {
           int iRetVal;
-          iRetVal = oAppObject.RemoteDataAccessSQL.AddExclusionDate(frmEx.ExcludedDate, excludedDate.ID);
+          oAppObject.RemoteDataAccessSQL.AddExclusionDate(frmEx.ExcludedDate, excludedDate.ID);
           this.LoadDates();
         }
       }
@@ -221,7 +221,7 @@ namespace ZALDETIA.AdministrativeUI
         if  (res == DialogResult.OK)
         {
           int iRetVal;
-          iRetVal = oAppObject.RemoteDataAccessSQL.AddExclusionDate(frmEx.ExcludedDate, excludedDate.ID);
+          oAppObject.RemoteDataAccessSQL.AddExclusionDate(frmEx.ExcludedDate, excludedDate.ID);
           this.LoadDates();
         }
       }

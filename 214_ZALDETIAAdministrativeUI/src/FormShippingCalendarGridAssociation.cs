@@ -1,6 +1,5 @@
 using ZALDETIA.AdministrativeUI.AdministrativeUIresources;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonUI;
 using ZALDETIA.IDataAccess;
 using System;
 using System.Collections.Generic;

@@ -6,7 +6,6 @@ using System.Linq;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.Callcenter;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.IDataAccess;
 

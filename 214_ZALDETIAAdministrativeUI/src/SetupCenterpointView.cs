@@ -792,6 +792,19 @@ namespace ZALDETIA.AdministrativeUI
         }
 
         /// <summary>
+        /// Puts the grouped fields first, each part keeping its order, so the saved view lists its
+        /// group columns ahead of the others.
+        /// </summary>
+        private void MoveGroupsToTop(CenterpointView view)
+        {
+            List<ACenterpointViewField> groups = view.Fields.FindAll(m => m.IsGroup);
+            List<ACenterpointViewField> others = view.Fields.FindAll(m => !m.IsGroup);
+            view.Fields.Clear();
+            view.Fields.AddRange(groups);
+            view.Fields.AddRange(others);
+        }
+
+        /// <summary>
         /// Returns one more than the highest sort index among grouped or sorted fields, or 0 when
         /// none have one. Indices 0 and 2 give 3.
         /// </summary>

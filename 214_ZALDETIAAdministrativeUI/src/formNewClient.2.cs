@@ -5,7 +5,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.UserManagement;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.Preferences;	// added for USE_CLIENT_PREFERENCES
-using ZALDETIA.DataStore;
 using WeltaRia.WebCommon;
 using ZALDETIA.CommonLibrary.NameValue;
 

@@ -7,27 +7,15 @@ using System.Windows.Forms;
 using System.Linq;
 using ZALDETIA.AdministrativeUI.AdministrativeUIresources;
 using ZALDETIA.AdministrativeUI.CustomUI;
-using ZALDETIA.AdministrativeUI.Helpers;
-using ZALDETIA.AdministrativeUI.WebCommonHelpers;
-using ZALDETIA.Application;
-using ZALDETIA.ClientsAndPricing;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.General;
-using ZALDETIA.CommonLibrary.LocalDataAccess;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.UtilityClasses;
-using ZALDETIA.CommonLibrary.WindowWrappers;
-using ZALDETIA.Cryptography;
 using ZALDETIA.CustomUIFramework;
 using ZALDETIA.CustomUIFramework.Events;
-using ZALDETIA.CustomUIFramework.Views;
 using WeltaRia;
 using WeltaRia.WebCommon;
 using ZALDETIA.UserManagement;
-using ZALDETIA.WebServicesCommon;
-using WebServicesCommon;
 using ResourceStrings = ZALDETIA.AdministrativeUI.AdministrativeUIresources.Strings;
 
 namespace ZALDETIA.AdministrativeUI

@@ -4,43 +4,17 @@ using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
 
-using BranchReservationTools;
-using Calendar;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.ApplicationObjects;
-using ZALDETIA.CommonLibrary.Pricing;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Properties;
-using ZALDETIA.CommonLibrary.Reporting.InvoiceReport;
-using ZALDETIA.CommonLibrary.Reporting.WorkOrder;
 using ZALDETIA.CommonLibrary.HelperClasses;
 using ZALDETIA.UserManagement;
-using ZALDETIA.Web.DataAccess;
-using ZALDETIA.WebCommon;
-using ZALDETIA.AdministrativeUI.Helpers;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.Operations.DatabaseAccess;
-using ZALDETIA.Operations.Support;
-using ZALDETIA.UserManagementDataAccess;
-using MindFusion.Common;
-using ZALDETIA.WebCommon.Quotes;
 using WeltaRia.WebCommon;
-using WeltaRia.WebCommon.PricingEngine;
-using ZALDETIA.ErrorHandlerLibrary;
-using DatabaseAccess.CommonLibrary;
-using ZALDETIA.OperationsManager.DatabaseAccess;
-using WeltaRia.FileUtilities;
-using WeltaRia.Config;
 using WeltaRia.ProgrammingPoints;
-using ZALDETIA.AdministrativeUI.HelperClasses;
-using ZALDETIA.Operations.Merge;
-using ZALDETIA.AdministrativeUI.CustomUI.Regions;
 using ZALDETIA.AdministrativeUI.CustomUI;
 using ZALDETIA.AdministrativeUI.AdministrativeUIresources;
 using ZALDETIA.CustomUIFramework;
-using WeltaRia.DatabaseAccess;
-using ZALDETIA.XmlUtilities.XmlEntities;
-using ZALDETIA.CommonLibrary.SSO;
 
 namespace ZALDETIA.AdministrativeUI
 {

@@ -453,9 +453,9 @@ namespace ZALDETIA.WorkflowProject
 					
 					// Any single parent or child counts as connected. Tasks linked only to each
 					// other pass, even if they never reach Start or End.
-					foreach(WorkflowTask t in task.ChildTasks)
+					foreach(int t in task.ChildTasks)
 						taskNotConnected = false;
-					foreach(WorkflowTask t in task.ParentTasks)
+					foreach(int t in task.ParentTasks)
 						taskNotConnected = false;
 					
 					if(taskNotConnected)

@@ -1,5 +1,4 @@
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonUI;
 using System;
 using System.Drawing;
 using System.Windows.Forms;

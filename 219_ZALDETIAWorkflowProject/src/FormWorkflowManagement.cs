@@ -555,7 +555,7 @@ namespace ZALDETIA.WorkflowProject
                 }
                 else
                 {
-                    m_oAppObject.RemoteDataAccess.GetAllClients(ref dsClients, ClientFilter.None);
+                    m_oAppObject.RemoteDataAccess.GetAllClients(out dsClients, ClientFilter.None);
                 }
                 if (dsClients != null && dsClients.Tables.Count > 0)
                 {

@@ -5,9 +5,7 @@ using System.Drawing;
 using ZALDETIA.User;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Actions;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonUI;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.HelperClasses;
 
@@ -183,7 +181,7 @@ namespace ZALDETIA.WorkflowProject
                     // the tasks after it unstarted.
                     if (task.Status == QuoteTaskStatuses.NotStartedActive && task.Type == TaskTypes.EngineeringProcess)
                     {
-                        if (!WorkflowHelperShared.StartEngineeringTask(info, task,ref workflowError, m_oCurrentQuote, m_oAppObject))
+                        if (!WorkflowHelperShared.StartEngineeringTask(info, task,out workflowError, m_oCurrentQuote, m_oAppObject))
                         {
                             CompleteTask(info, task, false);
                         }

@@ -49,6 +49,15 @@ namespace ZALDETIA.ApplicationPrefs
         public bool KeepCurrentCustomerPrice { get; set; }
         /// <summary>Ask with the price override dialog instead of using the kept choices.</summary>
         public bool ShowOverRidePriceOptions { get; set; }
+        /// <summary>Draw the line item control without hardware acceleration (for machines whose graphics driver fails it).</summary>
+        public bool ForceLineItemControlSoftwareRenderMode { get; set; }
+        /// <summary>The configurator new lines open in by default (a null choice for none).</summary>
+        public ConfiguratorChoice DefaultConfiguratorChoice { get; set; }
+        /// <summary>Start new quotes with the new quote wizard, and which of its steps to leave out.</summary>
+        public bool EnableNewQuoteWorkflow { get; set; }
+        public bool NoQuotePrefsInWorkflow { get; set; }
+        public bool NoContactPrefsInWorkflow { get; set; }
+        public bool ShowCreateContactInWorkflow { get; set; }
 
         /// <summary>One column of the quote search results as the user left it.</summary>
         public class ColumnHeader
@@ -120,6 +129,14 @@ namespace ZALDETIA.ApplicationPrefs
             w.WriteElementString("HideListPrice", HideListPrice.ToString());
             w.WriteElementString("ImagePPI", ImagePPI.ToString(System.Globalization.CultureInfo.InvariantCulture));
             w.WriteElementString("CalculateDPRatings", CalculateDPRatings.ToString());
+            w.WriteElementString("ForceLineItemControlSoftwareRenderMode", ForceLineItemControlSoftwareRenderMode.ToString());
+            w.WriteStartElement("DefaultConfiguratorChoice");
+            w.WriteRaw(DefaultConfiguratorChoice.GetSerialization());
+            w.WriteEndElement();
+            w.WriteElementString("EnableNewQuoteWorkflow", EnableNewQuoteWorkflow.ToString());
+            w.WriteElementString("NoQuotePrefsInWorkflow", NoQuotePrefsInWorkflow.ToString());
+            w.WriteElementString("NoContactPrefsInWorkflow", NoContactPrefsInWorkflow.ToString());
+            w.WriteElementString("ShowCreateContactInWorkflow", ShowCreateContactInWorkflow.ToString());
             w.WriteElementString("FractionTolerancePref", ((int)FractionTolerancePref).ToString(System.Globalization.CultureInfo.InvariantCulture));
             System.Drawing.Rectangle r = FormQuoteSearchCoordinates;
             w.WriteElementString("FormQuoteSearchCoordinates", string.Join(",", r.X, r.Y, r.Width, r.Height));
@@ -171,6 +188,19 @@ namespace ZALDETIA.ApplicationPrefs
                     case "HideListPrice": HideListPrice = bool.Parse(n.InnerText); break;
                     case "ImagePPI": ImagePPI = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
                     case "CalculateDPRatings": CalculateDPRatings = bool.Parse(n.InnerText); break;
+                    case "ForceLineItemControlSoftwareRenderMode": ForceLineItemControlSoftwareRenderMode = bool.Parse(n.InnerText); break;
+                    case "DefaultConfiguratorChoice":
+                        if (n.FirstChild != null)
+                        {
+                            ConfiguratorChoice choice = new ConfiguratorChoice();
+                            choice.LoadSerialization(n.FirstChild);
+                            DefaultConfiguratorChoice = choice;
+                        }
+                        break;
+                    case "EnableNewQuoteWorkflow": EnableNewQuoteWorkflow = bool.Parse(n.InnerText); break;
+                    case "NoQuotePrefsInWorkflow": NoQuotePrefsInWorkflow = bool.Parse(n.InnerText); break;
+                    case "NoContactPrefsInWorkflow": NoContactPrefsInWorkflow = bool.Parse(n.InnerText); break;
+                    case "ShowCreateContactInWorkflow": ShowCreateContactInWorkflow = bool.Parse(n.InnerText); break;
                     case "FractionTolerancePref": FractionTolerancePref = (MeasurementTypesFractionTolerance)int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
                     case "FormQuoteSearchCoordinates":
                         string[] parts = n.InnerText.Split(',');

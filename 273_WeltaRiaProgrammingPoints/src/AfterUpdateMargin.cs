@@ -16,7 +16,12 @@ namespace WeltaRia.ProgrammingPoints
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         AfterUpdateMarginParametersTypesAlways = 4, AfterWndCalculation, Normal,
         // Named by 123 baseShippingControl (the margin update around the shipping change).
-        BEFOR_UPDATES, AFTER_UPDATES
+        BEFOR_UPDATES, AFTER_UPDATES,
+        // Named by 233's line item info global change.
+        LineItemInfo,
+        CallUpdateMargin = 10,
+        // Named by 078 QuoteHeaderControl2 (the same number in BeforeUpdateMarginParametersTypes).
+        DuringQuoteHeaderUpdate = 11
     }
 
     public class AfterUpdateMarginParameters : BaseLineItemProgrammingPointParams

@@ -14,7 +14,12 @@ namespace WeltaRia.ProgrammingPoints
         LineItem,
         ORDER_PRICING = 3,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        AfterWndCalculation = 4, BeforeUpdateMarginParametersTypesAlways, Normal
+        AfterWndCalculation = 4, BeforeUpdateMarginParametersTypesAlways, Normal,
+        // Named by 233's line item info global change.
+        LineItemInfo,
+        CallUpdateMargin = 8,
+        // Named by 078 QuoteHeaderControl2 (the same number in AfterUpdateMarginParametersTypes).
+        DuringQuoteHeaderUpdate = 11
     }
 
     /// <summary>

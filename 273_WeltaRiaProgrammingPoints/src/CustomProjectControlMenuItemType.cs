@@ -14,6 +14,8 @@ namespace WeltaRia.ProgrammingPoints
         /// <summary>
         /// Adds options to menu that shows when you click on the Quote Name. Useful if you want to control what options are shown.
         /// </summary>
-        QuoteName
+        QuoteName,
+        // Named by 009 (the project tree/grid custom menu items).
+        ProjectControlTree, Quote, NewQuoteFromQuote
     }
 }

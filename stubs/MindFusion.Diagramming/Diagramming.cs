@@ -80,6 +80,7 @@ namespace MindFusion.Diagramming
         {
             m_links.Clear();
             m_nodes.Clear();
+            m_items.Clear();
         }
 
         public void Clear()
@@ -192,7 +193,7 @@ namespace MindFusion.Diagramming
 
         public DiagramNode() { Constraints = new NodeConstraints(); }
 
-        public RectangleF Bounds { get { return bounds; } }
+        public RectangleF Bounds { get { return bounds; } set { SetBounds(value); } }
 
         public RectangleF GetBounds() { return bounds; }
 

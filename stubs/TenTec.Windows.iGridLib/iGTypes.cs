@@ -17,7 +17,7 @@ namespace TenTec.Windows.iGridLib
     public enum iGElemControl { None, CheckBox }
     public enum iGContentAlignment { TopLeft, TopCenter, TopRight, MiddleLeft, MiddleCenter, MiddleRight, BottomLeft, BottomCenter, BottomRight }
 
-    public enum iGRowResizeMode { None, ColumnHeaderAndRows }
+    public enum iGRowResizeMode { None, ColumnHeaderAndRows, NotAllowed }
     public enum iGRowSelectionInCellModeTypes { None, CurCellRow, SingleRow }
     [Flags] public enum iGStringFormatFlags { None = 0, WordBreak = 1, WordWrap = 2, EndEllipsis = 4 }
     [Flags] public enum iGCellTypeFlags { None = 0, NoTextEdit = 1, DisplayStringCollection = 2, DropDownControl = 4, EditEnabled = 8 }
@@ -44,6 +44,7 @@ namespace TenTec.Windows.iGridLib
         public iGCellType Type { get; set; }
         public iGBool ReadOnly { get; set; }
         public iGBool SingleClickEdit { get; set; }
+        public iGBool Selectable { get; set; }
         public iGCellFlags Flags { get; set; } = iGCellFlags.DisplayText;
         public iGStringTrimming TextTrimming { get; set; }
         public iGEmptyStringAs EmptyStringAs { get; set; }

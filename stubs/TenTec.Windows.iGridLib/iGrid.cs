@@ -111,6 +111,8 @@ namespace TenTec.Windows.iGridLib
 
         public bool ReadOnly { get; set; }
         public bool SingleClickEdit { get; set; }
+        public bool HighlightSelCells { get; set; } = true;
+        public bool UniqueKeys { get; set; }
         public event EventHandler SelectionChanged;
 
         /// <summary>The cells of the selected rows, row by row.</summary>

@@ -7,6 +7,7 @@ namespace DorroTo.RenderControl.Primes {
         DoubleLinearGradient,
         None,
         DefaultColors,
-        Solid
+        Solid,
+        NoFill = None
     }
 }

@@ -3,6 +3,7 @@ using System.Windows.Forms;
 
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
+using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.LocalDataAccess;
 namespace ZALDETIA.ApplicationPrefs
 {

@@ -179,7 +179,7 @@ namespace ZALDETIA.GeneralUI
                     // A saved maximized state or a saved size below the current minimum is
                     // discarded. The form then opens at minimum size, centred on its parent, not
                     // maximized.
-                    if (m_oAppObject.User.ApplicationPreferences.FormQuoteSearchWindowState == ZALDETIA.ApplicationPrefs.ApplicationPrefs.FormWindowState.Maximized
+                    if (m_oAppObject.User.ApplicationPreferences.FormQuoteSearchWindowState == FormWindowState.Maximized
                         || (MinimumSize.Width > m_oAppObject.User.ApplicationPreferences.FormQuoteSearchCoordinates.Width
                         || MinimumSize.Height > m_oAppObject.User.ApplicationPreferences.FormQuoteSearchCoordinates.Height))
                     {

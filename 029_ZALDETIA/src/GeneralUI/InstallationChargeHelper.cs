@@ -147,7 +147,7 @@ namespace ZALDETIA.GeneralUI
                 }
                 else if (appObject.NetworkIsAvailable && !loadFromLocal)
                 {
-                    appObject.RemoteDataAccess.GetInstallationCategories(out categories, false, userLicense,
+                    appObject.RemoteDataAccess.GetInstallationCategories(ref categories, false, userLicense,
                         appObject.AppConfig.EnableInstallChargeFiltering, null, categoryName);
                 }
                 else
@@ -168,7 +168,7 @@ namespace ZALDETIA.GeneralUI
                 {
                     // clientID must be non-null on this path; the cast throws
                     // InvalidOperationException when it is null.
-                    appObject.RemoteDataAccess.GetInstallationCategories(out categories, false, userLicense,
+                    appObject.RemoteDataAccess.GetInstallationCategories(ref categories, false, userLicense,
                         appObject.AppConfig.EnableInstallChargeFiltering, new List<Guid>() { (Guid)clientID }, categoryName);
                 }
                 else
@@ -207,7 +207,7 @@ namespace ZALDETIA.GeneralUI
                 }
                 else
                 {
-                    appObject.RemoteDataAccess.GetInstallationChargesAll(out charges, userLicense,
+                    appObject.RemoteDataAccess.GetInstallationChargesAll(ref charges, userLicense,
                         appObject.AppConfig.EnableInstallChargeFiltering, null, chargeName);
                 }
             }
@@ -220,7 +220,7 @@ namespace ZALDETIA.GeneralUI
                 }
                 else
                 {
-                    appObject.RemoteDataAccess.GetInstallationChargesAll(out charges, userLicense,
+                    appObject.RemoteDataAccess.GetInstallationChargesAll(ref charges, userLicense,
                         appObject.AppConfig.EnableInstallChargeFiltering, clientID, chargeName);
                 }
             }

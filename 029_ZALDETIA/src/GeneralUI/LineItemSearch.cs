@@ -447,7 +447,7 @@ namespace ZALDETIA.GeneralUI
                                             if (m_oAppObject.User.ValidateSecurity("ElvovioQuoteStatusValues"))
                                             {
                                                 //Pending
-                                                oItem.Values.Add(QuoteStatus.Pending.ToString());
+                                                oItem.Values.Add(QuoteStatus.PENDING.ToString());
                                                 //PO Requested
                                                 oItem.Values.Add(QuoteStatus.POrequested.ToString());
                                                 //Order Approval Failed
@@ -470,7 +470,7 @@ namespace ZALDETIA.GeneralUI
                                             else
                                             {
                                                 //Pending
-                                                oItem.Values.Add(QuoteStatus.Pending.ToString());
+                                                oItem.Values.Add(QuoteStatus.PENDING.ToString());
                                                 if (m_oAppObject.AppConfig.CertifyVisible)
                                                 {
                                                     //Certify

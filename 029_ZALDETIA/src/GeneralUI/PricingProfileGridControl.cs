@@ -1074,7 +1074,7 @@ namespace ZALDETIA.GeneralUI
                     fCellValue = fCellValue / 100;
                     // With the MULTIPLIER display type a positive entry is inverted first: 25
                     // gives 1 - 0.25 = 0.75, and 1 - 0.75 leaves 0.25 in the first column.
-                    if (m_oUser.MarkupDisplayType == MarkupDisplayTypes.MULTIPLIER && fCellValue > 0)
+                    if (m_oUser.MarkupDisplayType == MarkupDisplayTypes.Multiplier && fCellValue > 0)
                         fCellValue = Math.Round(1 - fCellValue, 4);
                     fMultiplierOrGrossMargin -= fCellValue;
                     sMultiplierOrGrossMargin = fMultiplierOrGrossMargin.ToString();

@@ -360,7 +360,7 @@ private void lbQuotePrintHeaders_SelectedIndexChanged(object sender, EventArgs e
     {
         tbHeaderName.Text = oHeader.RealName;
         tbAddress.Text = oHeader.FormattedAddressInfomation;
-        if (ImageHelpers.LoadImage(oHeader.Logo, out Image oTemp))
+        if (UIImageHelpers.LoadImage(oHeader.Logo, out Image oTemp))
         {
             pbLogo.Image = oTemp;
         }

@@ -6,6 +6,8 @@ namespace ZALDETIA.GeneralUI {
         LoadForm,
         AddRow,
         EditRow,
-        RemoveRow
+        RemoveRow,
+        // Named by 009 (FormLISelect).
+        FORNEWLINES, ONLYUPDATESAVAILABLE
     }
 }

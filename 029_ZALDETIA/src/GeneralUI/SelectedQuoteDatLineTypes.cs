@@ -5,6 +5,8 @@ namespace ZALDETIA.GeneralUI {
     public enum SelectedQuoteDatLineTypes { 
         NotSet,
         LineItemMaster,
-        LineItem
+        LineItem,
+        // Named by 009 (FormLISelect).
+        SOURCELINE, CUSTOMLINE
     }
 }

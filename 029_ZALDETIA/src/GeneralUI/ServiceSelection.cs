@@ -61,7 +61,7 @@ namespace ZALDETIA.GeneralUI
 			// closes at once.
 			if (AppConfig.LockupServiceAllowed)
 			{
-				cboServiceType.Items.Add(ServiceTypes.Lockup);
+				cboServiceType.Items.Add(ServiceTypes.LockUp);
 			}
 
 			cboServiceType.SelectedItem	= ServiceTypes.Outright;

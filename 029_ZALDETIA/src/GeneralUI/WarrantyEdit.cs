@@ -589,7 +589,7 @@ namespace ZALDETIA.GeneralUI
                             // An unset status cell converts to false, so a new row left unchecked
                             // is saved as Inactive.
                             bool bActive = Convert.ToBoolean(gvr.Cells[colStatus.Index].Value);
-                            wl.Status = bActive ? WarrantyStatus.Active : WarrantyStatus.Inactive;
+                            wl.Status = bActive ? WarrantyStatus.Active : WarrantyStatus.InActive;
                             // The returned ID is stored on the object kept in the row's Tag.
                             wl.ID = m_oRDASQL.UpdateWarrantyLength(wl);
                         }

@@ -244,7 +244,7 @@ namespace ZALDETIA.GeneralUI
                 bool savePlus = false;
                 if (m_oAppObject.NetworkIsAvailable)
                 {
-                    ReturnCodes ret = m_oAppObject.RemoteDataAccess.SaveTemplate(m_oTemplate, ref connAvailable);
+                    ReturnCodes ret = m_oAppObject.RemoteDataAccess.SaveTemplate(m_oTemplate, out connAvailable);
                     // Any code other than 0x4 shows the error and skips the local save.
                     if (ret != (ReturnCodes)0x4)
                     {

@@ -46,7 +46,9 @@ namespace ZALDETIA.CommonLibrary.Brands
         ClientAssigned = 18,
         ClientAssociated = 19,
         ALL_ASSOCIATED_BRANDS = 20,
-        ADMIN_FILTERED_BRANDS = 21
+        ADMIN_FILTERED_BRANDS = 21,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        Configure = 22
     }
 
     /// <summary>

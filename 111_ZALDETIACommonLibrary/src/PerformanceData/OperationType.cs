@@ -130,6 +130,8 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
                 PrintOrExportWithReportOption = QuoteReportOptionSelected,
                 EmailReportMicrosoftOutlook = QuoteReportEmailed,
                 RunReport = 10053,
-                Add = 10054
+                Add = 10054,
+                // Named by 078 (CenterpointQuoteControls).
+                ContactDragDrop = ContactDraggingDropping, ClientChange = 27
 	}
 }

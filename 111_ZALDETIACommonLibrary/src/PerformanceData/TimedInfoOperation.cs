@@ -101,6 +101,8 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 	    UserGrillePatternChange = 10061,
 	    UserGrillePatternQuestionChange = 10062,
 	    Wrapping = 10063,
-	    jiNotSet = 10064
+	    jiNotSet = 10064,
+		Save = QuoteSave,
+		OrderConfigsInQuote = 10065
 	}
 }

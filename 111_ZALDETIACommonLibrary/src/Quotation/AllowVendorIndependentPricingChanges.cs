@@ -11,6 +11,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         OnWithVendorParts = 4,
         // Named by 078 (CenterpointQuoteControls).
-        AllowAllVendorChanges = 5
+        AllowAllVendorChanges = 5,
+        // Members the business logic names (appended).
+        NoDependentVendorPricing = 6
     }
 }

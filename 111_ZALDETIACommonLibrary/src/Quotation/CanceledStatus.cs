@@ -12,8 +12,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Canceled = True,
 		IsActive = False,
 		Yes = True,
-		Uncancel = False,
-		// Named by 152's helpers (ZALDETIA.HelperClasses).
-		CanceledByUser = 2
+		Uncancel = False
 	}
 }

@@ -25,6 +25,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Inventory = 15, VirtualModel,
 	    // Members the business logic names (appended).
 	    FieldData = 17,
-	    ShippingRevision = 18
+	    ShippingRevision = 18,
+        // Named by 123 (BaseQuoteHeader).
+        CloseCoupling = 19
 	}
 }

@@ -120,6 +120,20 @@ namespace ZALDETIA.CommonLibrary
         Branch = 119, Cabinetry, Custom, CustomAccessory, CustomConfigurator, FixedEscutcheonWithStackExhaust, FlatMaterial, Group, ISTModelConfigurator, InductionUnit, ManualInvoiceLine, ManufacturerSpecial, NewModel, Note, PackageOption, PartNumberConfigurator, PenthouseCurb, QuickPick, QuickPickSearchPrice, Screen, ServiceConfigurator, ServicePackageHeader, ServiceRepair, Services, Template, Track, User, ValueCode,
         Wireless = 201,
         // Named by 078 (CenterpointQuoteControls).
-        ProductKnowledge = 202, Ips, FrameWorkLine, Discounted, CategoryMarkup
+        ProductKnowledge = 202, Ips, FrameWorkLine, Discounted, CategoryMarkup,
+        SERVICE_CONFIG = 207,
+        DOOR_CONFIG = 208,
+        OPERATOR_CONFIG = 209,
+        ACCESSORY = 210,
+        OPTION_TEMPLATE_CONFIG = 211,
+        FRIGHT = 212,
+        // Named by 233's pricing global changes (lines it skips).
+        Comment = 213,
+        SubTotal = 214,
+        PreConfigured = 215,
+        // Named by 152's helpers (ZALDETIA.HelperClasses).
+        PDCore = 216,
+        // Named by 078 (CenterpointQuoteControls).
+        StockUnitConfigurator = 217
     }
 }

@@ -10,6 +10,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         IgnoreProfiles = 1,
         MarkupPctSetByConfigurator = 2, Default = Standard,
         // Named by 078 (CenterpointQuoteControls).
-        UsePricingOptions = Standard, IgnorePricingOptions = IgnoreProfiles
+        UsePricingOptions = Standard, IgnorePricingOptions = IgnoreProfiles,
+        // Named by 233's pricing global changes, which combine the options as flags: none set, and the pricing profile flag.
+        None = Standard, PricingProfile = 4
     }
 }

@@ -79,6 +79,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         zaldetiaOrderPad_WorkFlow_Cancelled = 124,
         Printed = Print,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        WorkflowTaskSet = 125, WorkflowUpdate
+        WorkflowTaskSet = 125, WorkflowUpdate,
+        // Named by 219 (the workflow screens).
+        CreateAdHocTask = 127, Workflow = 128
 	}
 }

@@ -15,6 +15,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Both,
 		Part,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
-		Installation = 9
+		Installation = 9,
+		SERVICE_ADDER = 10,
+		// Named by 233's global changes: the install line itself; install/ship and sell/install lines.
+		InstallationItem = IsInstallaLine,
+		InstallShip = 11,
+		SellInstall = 12
 	}
 }

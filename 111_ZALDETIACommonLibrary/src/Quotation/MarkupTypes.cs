@@ -25,6 +25,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 078 (CenterpointQuoteControls).
 		DML_MARKUP_DEALER = Markup, DML_MARKUP_DISCOUNT = Discount,
 		// Named by 029's pricing profile grid (its gross margin comes from the markup percent).
-		DEFAULT = 14
+		DEFAULT = 14,
+        // Named by 009 (line copy).
+        DiscountType = Discount, Replace = 15, TotalMarkup = 16,
+        // Named by 078 (CenterpointQuoteControls).
+        NoContactPreference = 17
 	}
 }

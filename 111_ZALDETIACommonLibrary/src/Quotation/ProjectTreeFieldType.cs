@@ -35,5 +35,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         LastRemoteUpdate = 17,
         QuoteOrderedDate = 18,
         PO = PONumber,
+        // Named by 009 (the project grid).
+        CustomerPO = PONumber, LastUpdatedOn = LastModified, BookDate = 19, CustomField1, CustomField2,
 	}
 }

@@ -3,6 +3,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	public enum QuoteFlags
 	{
 		None,
-		FollowUp
+		FollowUp,
+        // Named by 009 (FormQuoteFlagMessage, project grid).
+        NoFlag = None, Red
 	}
 }

@@ -148,6 +148,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	    ReadyForPAC = 169,
 	    Review = 170,
 	    ReviewUrgently = 171,
-	    SpecialOrder = 172
+	    SpecialOrder = 172,
+	    // Named by 009 (the project tree/grid and Form1): the same statuses under their names there, then new ones.
+	    QuoteCancelled = Canceled, QuoteCertified = Certified, QuoteArchived = Archived, QuoteOrderHold = OrderHeld, QuoteSpecialOrder = SpecialOrder, PendingBooking = PendingBooked, PendingPrepaidNumberEntry = PendingPrePayNumber, WaitingForVerification = PendingVerification,
+	    RubberStampNotYetProcessed = 173, Prospect, PendingOrderUploadError, WaitingForSpecialOrder, ReadyToCreateWebOrderJD, PendingScratchError, PendingOrderWithErrors, PendingOrderProcessing, Bid, QuoteOnHold, PendingOrderSubmission, PendingOrderConfirmation, Dirty, Waiting_On_Engineering, VerificationRequested, SPECIALORDERSENT, SENTTOADMIN, RECEIVEDFROMADMIN, PendingReverification, PendingOrderTransmission, OrderTransmitted, OrderProcessing, OrderPlaced, Memo, Executed, Credit
 	}
 }

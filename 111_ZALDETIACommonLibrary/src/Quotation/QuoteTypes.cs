@@ -14,6 +14,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         CustomerQuote = 7, Project, SimplifiedNegotiation, Traditional,
         // Named by 078 (CenterpointQuoteControls).
-        DealerQuote = 11
+        DealerQuote = 11,
+        // Named by 078 (CenterpointQuoteControls).
+        TwoStepPO = 12
     }
 }

@@ -12,7 +12,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         Normal = None,
         Unread = 4,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        NoCharge = 5, ReturnLimSubtotalsReversed,
+        ReturnLimSubtotalsReversed = 5,
         ReturnLIM = Return
     }
 }

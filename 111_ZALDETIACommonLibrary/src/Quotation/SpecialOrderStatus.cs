@@ -23,6 +23,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
 		InEngineering = 13, NeedsEngineering, ResubmitEngineering,
 		// Named by 078 (CenterpointQuoteControls).
-		Submitted = 16
+		Submitted = 16,
+		// Named by 009 (special order list, mass change, line copy).
+		SPECIALORDERERROR = Error, SPECIALORDERFINISHED = Finished, Quoting_Complete = 17, Final_Canceled, Canceled, NotApplicable,
+		// Named by 006 (special order screens).
+		NotSet = None
 	}
 }

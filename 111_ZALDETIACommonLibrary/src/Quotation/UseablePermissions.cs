@@ -18,6 +18,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
 		CannotUseOutsideDateRange = 5, NotInDateRangeForPricing, NotInDateRangeForShipping, NotUseable, PromptUseable, RequiresFeedback, RestrictedUseable, UnavailableCost,
 		// Named by 123 baseShippingControl (the line may be edited and deleted).
-		EditAndDelete
+		EditAndDelete,
+		Useable = Valid
 	}
 }

@@ -26,7 +26,7 @@ public static class CancellationHelper
     {
         // Cancelled or void quotes can't be cancelled again. Taken orders need CanCancelOrder and
         // anything else needs CanCancelQuote.
-        bool okToCancel = appObject.AppConfig.AllowCancel && quote.Status != QuoteStatus.IsCancelled && quote.Status != QuoteStatus.IsVoid && appObject.NetworkIsAvailable && (appObject.AppConfig.EnableLineItemCancelButton || (allowZeroQtyCancel && appObject.AppConfig.EnableLineItemZeroQtyCancel)) && appObject.User.ValidateSecurity(quote.Status == QuoteStatus.IsOrderTaken ? "CanCancelOrder" : "CanCancelQuote");
+        bool okToCancel = appObject.AppConfig.AllowCancel && quote.Status != QuoteStatus.Canceled && quote.Status != QuoteStatus.IsVoid && appObject.NetworkIsAvailable && (appObject.AppConfig.EnableLineItemCancelButton || (allowZeroQtyCancel && appObject.AppConfig.EnableLineItemZeroQtyCancel)) && appObject.User.ValidateSecurity(quote.Status == QuoteStatus.IsOrderTaken ? "CanCancelOrder" : "CanCancelQuote");
         okToCancel = programmingPoints?.AllowCancelOrder(new AllowCancelOrderParams(appObject, quote, okToCancel)) ?? okToCancel;
 
         return okToCancel;
@@ -37,7 +37,7 @@ public static class CancellationHelper
         // Status is always IsCancelled here, so whether it was an order is read from
         // FirstOrderDate instead.
         var isOrder = quote.FirstOrderDate != System.DateTime.MinValue;
-        bool okToCancel = appObject.AppConfig.AllowCancel && quote.Status == QuoteStatus.IsCancelled && appObject.NetworkIsAvailable && (appObject.AppConfig.EnableLineItemCancelButton || (allowZeroQtyCancel && appObject.AppConfig.EnableLineItemZeroQtyCancel)) && appObject.User.ValidateSecurity(isOrder ? "CanCancelOrder" : "CanCancelQuote");
+        bool okToCancel = appObject.AppConfig.AllowCancel && quote.Status == QuoteStatus.Canceled && appObject.NetworkIsAvailable && (appObject.AppConfig.EnableLineItemCancelButton || (allowZeroQtyCancel && appObject.AppConfig.EnableLineItemZeroQtyCancel)) && appObject.User.ValidateSecurity(isOrder ? "CanCancelOrder" : "CanCancelQuote");
         okToCancel = programmingPoints?.AllowUncancelOrder(new AllowUncancelOrderParams(appObject, quote, okToCancel)) ?? okToCancel;
         return okToCancel;
     }
@@ -50,7 +50,7 @@ public static class CancellationHelper
     public static bool CheckCanceledLinesForActiveAppointments(clsQuotation quote, CanceledStatus canceledStatus, clsApplicationObject appObject, List<clsLineItemMaster> linesToProcess, bool? lineListHasServiceLines)
     {
         bool? hasActiveAppointments = null;
-        if (canceledStatus == CanceledStatus.Cancelled)
+        if (canceledStatus == CanceledStatus.Canceled)
         {
             if (lineListHasServiceLines == null)
             {
@@ -60,7 +60,7 @@ public static class CancellationHelper
                     {
                         foreach (clsLineItem li in lim)
                         {
-                            if (li.Canceled == CanceledStatus.Cancelled && li.ConfiguratorType == ConfiguratorTypes.Services)
+                            if (li.Canceled == CanceledStatus.Canceled && li.ConfiguratorType == ConfiguratorTypes.Services)
                             {
                                 lineListHasServiceLines = true;
                                 break;

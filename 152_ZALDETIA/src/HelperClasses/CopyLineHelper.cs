@@ -53,7 +53,7 @@ namespace ZALDETIA.HelperClasses
                return false;
 
             //If this is a vendor line not child quote and not a returned lim also Not Contract Adj, need to check against unresovled or dealer only
-            if (lineItemMaster.IsDealerVendorLine && quote.ChildType != ChildQuoteTypes.ChildQuote && lineItemMaster.ReturnLIM == ReturnLIMTypes.NotReturnLIM && !lineItemMaster.ContractAdjustment)
+            if (lineItemMaster.IsDealerVendorLine && quote.ChildType != ChildQuoteTypes.ChildQuote && lineItemMaster.ReturnLIM == ReturnLIMTypes.None && !lineItemMaster.ContractAdjustment)
             {
                //use or
                bool typenotinstall = false;
@@ -89,7 +89,7 @@ namespace ZALDETIA.HelperClasses
                bool typenotinstall = false;
                // Return lines and contract adjustments keep typenotinstall false, so they are
                // always refused below.
-               if (lineItemMaster.ReturnLIM == ReturnLIMTypes.NotReturnLIM && lineItemMaster.ContractAdjustment == false)
+               if (lineItemMaster.ReturnLIM == ReturnLIMTypes.None && lineItemMaster.ContractAdjustment == false)
                {
                   if (lineItem == null || (lineItem.Installable != Installable.Installation && lineItem.ConfiguratorType != ConfiguratorTypes.ServicePackageHeader))
                   {
@@ -369,7 +369,7 @@ namespace ZALDETIA.HelperClasses
 
          // On quotes not yet ordered, or when ResetNumberAfterDelete is on, the next line number
          // is recalculated so numbering stays compact.
-         if (quote.Status == QuoteStatus.Pending || quote.Status == QuoteStatus.Commit || quote.Status == QuoteStatus.WaitingForApproval)
+         if (quote.Status == QuoteStatus.PENDING || quote.Status == QuoteStatus.Commit || quote.Status == QuoteStatus.PendingApproval)
          {
             //For these statuses when ResetNumberAfterDelete setting is true then remember to reset the next line item number...
             if (appObject.AppConfig.ResetNumberAfterDelete || (quote.FirstOrderDate == DateTime.MinValue && quote.Status != QuoteStatus.Production))
@@ -538,7 +538,7 @@ namespace ZALDETIA.HelperClasses
                      hasPermission = false;
                }
                break;
-            case PKTypes.InternalOnly:
+            case PKTypes.Internal:
                {
                   if (!appObj.User.ValidateSecurity("InternalPK"))
                      hasPermission = false;

@@ -55,7 +55,7 @@ namespace ZALDETIA.HelperClasses
                 } //looking through the lines in the current line item master
             } //looking through the line items in the quote
 
-            if (quote.ChildType == ChildQuoteTypes.CreditMemo) //cannot copy this because it wouldn't be able to be associated to the original order
+            if (quote.ChildType == ChildQuoteTypes.Credit) //cannot copy this because it wouldn't be able to be associated to the original order
             {
                 return Strings.CannotCopyCreditMemoMessage;
             }

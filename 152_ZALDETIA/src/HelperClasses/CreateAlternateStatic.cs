@@ -82,7 +82,7 @@ namespace ZALDETIA.HelperClasses
                 alternateQuote.QuotePayments = originalQuote.QuotePayments.Clone();
 
             // resetting all of the fields for bill to/ship to addresses, as well as the CostSelectedAt property so it can be retained if applicable.
-            bool resetVendorIndependentCostSelectedAt = appObject.AppConfig.AllowVendorIndependentPricingChanges == AllowVendorIndependentPricingChanges.DisallowVendorIndependentPricingChanges;
+            bool resetVendorIndependentCostSelectedAt = appObject.AppConfig.AllowVendorIndependentPricingChanges == AllowVendorIndependentPricingChanges.Never;
             alternateQuote.ResetLIMFieldsForCopy(removeSpecialOrderApproval, appObject.AppConfig.PKSetsSpecialOrderPrice, resetVendorIndependentCostSelectedAt, resetSpecialOrderBOM);
 
             // Keep the shipping branch of the original quote.

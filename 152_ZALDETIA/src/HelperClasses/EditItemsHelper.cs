@@ -58,7 +58,7 @@ namespace ZALDETIA.HelperClasses
          // Because we may have changed the price after the pricing was determined, and the pricing system is
          // only aware of what it figures it needs to be (bug 100129)...
          BeforeUpdateMarginParameters pl = new BeforeUpdateMarginParameters(
-            BeforeUpdateMarginParametersTypes.BeforeUpdateMarginOneLIM, quote, lim, null, appObject, true);
+            BeforeUpdateMarginParametersTypes.LineItemMaster, quote, lim, null, appObject, true);
          // The before and after programming points bracket the margin update, so extensions see
          // the state both before and after it runs.
          programmingPoints.BeforeUpdateMargin(pl);
@@ -66,7 +66,7 @@ namespace ZALDETIA.HelperClasses
          // by the edit and not only on what the pricing system originally worked out.
          appObject.UpdateMarginFromQuote(lim, quote, true, useCustomerListPriceCodes);
          AfterUpdateMarginParameters pn = new AfterUpdateMarginParameters(
-            AfterUpdateMarginParametersTypes.AfterUpdateMarginOneLIM, quote, lim, null, appObject);
+            AfterUpdateMarginParametersTypes.LineItemMaster, quote, lim, null, appObject);
          programmingPoints.AfterUpdateMargin(pn);
       }
 
@@ -128,7 +128,7 @@ namespace ZALDETIA.HelperClasses
             return false;
 
          // Fix the LIM number
-         if (quote.Status == QuoteStatus.Open || quote.Status == QuoteStatus.OpenQuote)
+         if (quote.Status == QuoteStatus.Open || quote.Status == QuoteStatus.Open)
          {
             // we are in quote mode
             if (appObject.AppConfig.ResetNumberAfterDelete || (quote.FirstOrderDate == DateTime.MinValue && quote.Status != QuoteStatus.O45WASDelayed))
@@ -391,11 +391,11 @@ namespace ZALDETIA.HelperClasses
             if (!programmingPoints.DoesTieredPricingExistForBrand(tpParameters))
             {
                BeforeUpdateMarginParameters pl = new BeforeUpdateMarginParameters(
-                  BeforeUpdateMarginParametersTypes.BeforeUpdateMarginOneLIM, quote, limNew, null, appObject);
+                  BeforeUpdateMarginParametersTypes.LineItemMaster, quote, limNew, null, appObject);
                programmingPoints.BeforeUpdateMargin(pl);
                appObject.UpdateMarginFromQuote(limNew, quote, true, bUseCustomerListPriceCodes);
                AfterUpdateMarginParameters pn = new AfterUpdateMarginParameters(
-                  AfterUpdateMarginParametersTypes.AfterUpdateMarginOneLIM, quote, limNew, null, appObject);
+                  AfterUpdateMarginParametersTypes.LineItemMaster, quote, limNew, null, appObject);
                programmingPoints.AfterUpdateMargin(pn);
             }
 
@@ -491,7 +491,7 @@ namespace ZALDETIA.HelperClasses
 
             // we want the quantity of the line item to be returned after a new line is inserted
             if (limNew.LineItemCount() == 1
-               && limNew.LineItems[0].ConfiguratorType != ConfiguratorTypes.ManualInvoiceLine)
+               && ((clsLineItem)limNew.LineItems[0]).ConfiguratorType != ConfiguratorTypes.ManualInvoiceLine)
             {
                // Only a single non-manual line copies its quantity up to the LineItemMaster; with
                // several lines the LineItemMaster quantity is left as it was.

@@ -6,7 +6,6 @@ using WeltaRia;
 using WeltaRia.ProgrammingPoints;
 using DorroTo.RenderControl.DrawDXF;
 using DorroTo.RenderControl;
-using ZALDETIA.DataAccess;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.User;
@@ -28,24 +27,24 @@ namespace ZALDETIA.HelperClasses
             var user = appObject.User;
             var appConfig = appObject.AppConfig;
             bool cancelFee = appConfig.PromptForCancelFeeIfPastLRD;
-            var canCancel = CanLineBeCanceled.Yes;
+            var canCancel = CanLineBeCanceled.CanBeCanceled;
 
             //Is this a BOM line?
             if (lineItemMaster == null || lineItemMaster.LineItems == null || lineItemMaster.LineItems.Count == 0)
             {
-                canCancel = CanLineBeCanceled.No;
+                canCancel = CanLineBeCanceled.CannotBeCanceled;
             }
 
             //Is the quote read only?
             if (readOnly)
             {
-                canCancel = CanLineBeCanceled.No;
+                canCancel = CanLineBeCanceled.CannotBeCanceled;
             }
 
             //Is the app configuration disabled?
             if (appObject.ApplicationDisabled)
             {
-                canCancel = CanLineBeCanceled.No;
+                canCancel = CanLineBeCanceled.CannotBeCanceled;
             }
 
             //Are all the line items cancelled or deleted?
@@ -55,27 +54,27 @@ namespace ZALDETIA.HelperClasses
             // null master or a null item list throws here.
             foreach (clsLineItem line in lineItemMaster.LineItems)
             {
-                if (line.Canceled != CanceledStatus.Cancelled) { bAllLinesCancelled = false; }
+                if (line.Canceled != CanceledStatus.Canceled) { bAllLinesCancelled = false; }
                 if (!line.Deleted) { bAllLinesDeleted = false; }
                 // Stops as soon as both flags are false, because neither can turn true again.
                 if (bAllLinesCancelled == false && bAllLinesDeleted == false) { break; }
             }
             // Checked after the all-cancelled check, so a line that is both all cancelled and all
             // deleted reports Deleted.
-            if (bAllLinesCancelled == true) { canCancel = CanLineBeCanceled.Cancelled; }
-            if (bAllLinesDeleted== true) { canCancel = CanLineBeCanceled.Deleted; }
+            if (bAllLinesCancelled == true) { canCancel = CanLineBeCanceled.AlreadyCanceled; }
+            if (bAllLinesDeleted== true) { canCancel = CanLineBeCanceled.AlreadyDeleted; }
 
             //Is this a line from a manufacturer?
             if (lineItemMaster.IsDealerVendorLine)
             {
-                canCancel = CanLineBeCanceled.No;
+                canCancel = CanLineBeCanceled.CannotBeCanceled;
                 //To Let a dealer not be able to cancel lines that comes from the manufacturer
             }
 
             //Are they allowed to cancel lines? (Cancel, cancel fee, 0 qty)
             if (!appConfig.EnableLineItemCancelButton && !appConfig.EnableLineItemZeroQtyCancel)
             {
-                canCancel = CanLineBeCanceled.No;
+                canCancel = CanLineBeCanceled.CannotBeCanceled;
             }
 
             //Is the line locked or does it have missing PK?
@@ -83,9 +82,9 @@ namespace ZALDETIA.HelperClasses
             {
                 if (!cancelFee)
                 {
-                    if (!lineItemMaster.ContractAdjustment && lineItemMaster.ReturnLIM == ReturnLIMTypes.NotReturn)
+                    if (!lineItemMaster.ContractAdjustment && lineItemMaster.ReturnLIM == ReturnLIMTypes.None)
                     {
-                        canCancel = CanLineBeCanceled.No;
+                        canCancel = CanLineBeCanceled.CannotBeCanceled;
                     }
                 }
             }
@@ -93,29 +92,29 @@ namespace ZALDETIA.HelperClasses
             //Are any of the lines installable, or user context mismatched (does this apply to cancel?), or not enough out of secruity?
             foreach (clsLineItem line in lineItemMaster.LineItems)
             {
-                if (line.Installable == Installable.Yes)
+                if (line.Installable == Installable.Installable)
                 {
-                    canCancel = CanLineBeCanceled.No;
+                    canCancel = CanLineBeCanceled.CannotBeCanceled;
                 }
 
-                if (line.ConfiguratorType == ConfiguratorTypes.Charge)
+                if (line.ConfiguratorType == ConfiguratorTypes.ChargeLine)
                 {
-                    canCancel = CanLineBeCanceled.No;
+                    canCancel = CanLineBeCanceled.CannotBeCanceled;
                 }
 
                 switch (line.ConfiguratorType)
                 {
-                    case ConfiguratorTypes.Charge:
+                    case ConfiguratorTypes.ChargeLine:
                     case ConfiguratorTypes.QuickPick:
                     case ConfiguratorTypes.QuickPickSearchPrice:
-                        canCancel = CanLineBeCanceled.No;
+                        canCancel = CanLineBeCanceled.CannotBeCanceled;
                         break;
                 }
 
 				//TFS #40851: If line item is manufacturer user has created dealer shouldn't be able to cancel
 				if (line.ConfiguratorType == ConfiguratorTypes.ManufacturerSpecial && line.CreatedByInternalUser && !user.Manufacturer)
 				{
-					canCancel = CanLineBeCanceled.No;
+					canCancel = CanLineBeCanceled.CannotBeCanceled;
 				}
 
 				// TFS #43493: Not able to line unbundle in the quote detail
@@ -123,7 +122,7 @@ namespace ZALDETIA.HelperClasses
 				// So, we should not be allowed to cancel the line here if user doesn't have permission, it has to happen beforehand, because the user may only have limited permission like Change Product Break Down, in which case we would be left in a broken state.
 				if (line.ConfiguratorType == ConfiguratorTypes.User && !user.ValidateSecurity("CustomLineItem"))
 				{
-					canCancel = CanLineBeCanceled.No;
+					canCancel = CanLineBeCanceled.CannotBeCanceled;
 				}
 			}
 
@@ -194,11 +193,11 @@ namespace ZALDETIA.HelperClasses
             if (LineCanBeCanceledReactive(lim, lineCancelParams, cancelFee))
             {
                 var newQuantity = 0f;
-                if (lineCancelParams.CancelledStatus == CanceledStatus.NotCancelled) { newQuantity = 1f; }
+                if (lineCancelParams.CancelledStatus == CanceledStatus.NotCanceled) { newQuantity = 1f; }
 
                 // The fee line is added before the quantities are zeroed and before the cancel
                 // hooks run. If a hook refuses below, the fee line stays on the quote.
-                if (cancelFee && lineCancelParams.CancelledStatus == CanceledStatus.Cancelled)
+                if (cancelFee && lineCancelParams.CancelledStatus == CanceledStatus.Canceled)
                 {
                     // A cancel fee needs either the fee dialog or a preset fee. Without one of
                     // them the cancel is refused before anything changes.
@@ -234,7 +233,7 @@ namespace ZALDETIA.HelperClasses
                 }
 
                 var litemcBefore = new BeforeLineItemCancelParameters(lineCancelParams.Quote, lim, lineCancelParams.AppObject, lineCancelParams.SecondMeasure, lineCancelParams.SuppressUI);
-                if (lineCancelParams.CancelledStatus == CanceledStatus.Cancelled)
+                if (lineCancelParams.CancelledStatus == CanceledStatus.Canceled)
                 {
                     // A refusal from a Before hook returns false after the quantities may already
                     // have been changed above.
@@ -243,7 +242,7 @@ namespace ZALDETIA.HelperClasses
                         return false;
                     }
                 }
-                else if (lineCancelParams.CancelledStatus == CanceledStatus.NotCancelled && 
+                else if (lineCancelParams.CancelledStatus == CanceledStatus.NotCanceled && 
                     !lineCancelParams.ProgrammingPoints.BeforeLineItemUncancel(litemcBefore))
                 {
                     return false;
@@ -253,7 +252,7 @@ namespace ZALDETIA.HelperClasses
                 // A programming point can turn a non-customer cancel into a hard delete; the
                 // caller sees this through HardDeleted.
                 if (!lineCancelParams.CustomerCancel &&
-                    lineCancelParams.CancelledStatus == CanceledStatus.Cancelled &&
+                    lineCancelParams.CancelledStatus == CanceledStatus.Canceled &&
                     lineCancelParams.ProgrammingPoints.LineItemCancelCanDelete(lineItemParams))
                 {
                     DeleteItemGuts(lineCancelParams.Quote, lim, false, lineCancelParams.AppObject.AppConfig.ResetNumberAfterDelete);
@@ -270,12 +269,12 @@ namespace ZALDETIA.HelperClasses
                 var litemc = new AfterLineItemCancelParameters(lineCancelParams.Quote, lineCancelParams.LIM, lineCancelParams.AppObject, lineCancelParams.SecondMeasure, lineCancelParams.SuppressUI);
                 // Cancel returns true even if AfterLineItemCancel returns false. Only the uncancel
                 // path honours its After hook's result.
-                if (lineCancelParams.CancelledStatus == CanceledStatus.Cancelled)
+                if (lineCancelParams.CancelledStatus == CanceledStatus.Canceled)
                 {
                     lineCancelParams.ProgrammingPoints.AfterLineItemCancel(litemc);
 					return true;
 				}
-                else if (lineCancelParams.CancelledStatus == CanceledStatus.NotCancelled && !lineCancelParams.ProgrammingPoints.AfterLineItemUncancel(litemc))
+                else if (lineCancelParams.CancelledStatus == CanceledStatus.NotCanceled && !lineCancelParams.ProgrammingPoints.AfterLineItemUncancel(litemc))
                 {
                     return false;
                 }
@@ -304,7 +303,7 @@ namespace ZALDETIA.HelperClasses
                         when !cancelParams.AppObject.User.Manufacturer:
                         cancelParams.FailureMessage = Strings.PermissionDenied;
                         return false;
-                    case ConfiguratorTypes.Charge:
+                    case ConfiguratorTypes.ChargeLine:
                     case ConfiguratorTypes.QuickPick:
                     case ConfiguratorTypes.QuickPickSearchPrice:
                         cancelParams.FailureMessage = Strings.PermissionDenied;
@@ -312,7 +311,7 @@ namespace ZALDETIA.HelperClasses
                 }
             }
 
-            if (!line.ContractAdjustment && line.ReturnLIM == ReturnLIMTypes.NotReturn)
+            if (!line.ContractAdjustment && line.ReturnLIM == ReturnLIMTypes.None)
             {
                 if (line.IsLocked || line.MissingPK)
                 {
@@ -411,13 +410,13 @@ namespace ZALDETIA.HelperClasses
 
             // The vendor-independent flag is set only for a customer cancel. Any other call,
             // uncancel included, clears it on the whole subtree.
-            if ((cancelledStatus == CanceledStatus.Cancelled) & customerCancel)
+            if ((cancelledStatus == CanceledStatus.Canceled) & customerCancel)
             {
-                oLI.VendorIndependentCanceled = CanceledStatus.Cancelled;
+                oLI.VendorIndependentCanceled = CanceledStatus.Canceled;
             }
             else
             {
-                oLI.VendorIndependentCanceled = CanceledStatus.NotCancelled;
+                oLI.VendorIndependentCanceled = CanceledStatus.NotCanceled;
             }
 
             foreach (clsLineItem childOLI in oLI.LineItems)
@@ -508,7 +507,7 @@ namespace ZALDETIA.HelperClasses
                 {
                     //Run the pricing using a number
                     ParadigmPlus.PricingShared.CalculateTouchTimePricing(appObject, licenseID, intNewQuantity, serviceLine,
-                        lineTouchTime, ref dummyListPrice, ref perTimeTouchTimePiecesPrice, ref dummyPieces, ref totalTime);
+                        lineTouchTime, out dummyListPrice, out perTimeTouchTimePiecesPrice, out dummyPieces, out totalTime);
                     lineTouchTime.TotalTime = totalTime;
                     newPricePerHUPieces += perTimeTouchTimePiecesPrice;
                     // Divides by the whole-piece count, so a quantity below 1 floors to 0 and this
@@ -587,7 +586,7 @@ namespace ZALDETIA.HelperClasses
 
                 // Charge items change quantity only when the whole master is a single-item charge
                 // line; inside a BOM they keep their own quantity.
-                if (IsChargeLine(lineItemMaster) || lineItem.ConfiguratorType != ConfiguratorTypes.Charge)
+                if (IsChargeLine(lineItemMaster) || lineItem.ConfiguratorType != ConfiguratorTypes.ChargeLine)
                 {
                     SetLineItemQuantity(lineItem, newQuantity, lineItemMaster, appObject, quote);
                     SetLineItemExtendedPrices(lineItem, appObject, quote);
@@ -600,7 +599,7 @@ namespace ZALDETIA.HelperClasses
 
                 foreach (clsLineItem li in lineItemMaster.LineItems)
                 {
-                    if (IsChargeLine(lineItemMaster) || li.ConfiguratorType != ConfiguratorTypes.Charge)
+                    if (IsChargeLine(lineItemMaster) || li.ConfiguratorType != ConfiguratorTypes.ChargeLine)
                     {
                         // The multiplier is the item's share of the old master quantity. With old
                         // 2, item 4 and new 3, the multiplier is 2 and the item becomes 6. An old
@@ -633,7 +632,7 @@ namespace ZALDETIA.HelperClasses
                 }
                 else
                 {
-                    lineItemMaster.ReturnLIM = ReturnLIMTypes.NotReturn;
+                    lineItemMaster.ReturnLIM = ReturnLIMTypes.None;
                 }
             }
 
@@ -707,7 +706,7 @@ namespace ZALDETIA.HelperClasses
                 }
                 else
                 {
-                    lineItemMaster.ReturnLIM = ReturnLIMTypes.NotReturn;
+                    lineItemMaster.ReturnLIM = ReturnLIMTypes.None;
                 }
             }
             return result;
@@ -809,7 +808,7 @@ namespace ZALDETIA.HelperClasses
             var allCanceledDeleted = (lim.LineItems.Count != 0);
             foreach (clsLineItem oLI in lim.LineItems)
             {
-                if (oLI.Canceled != CanceledStatus.Cancelled && !oLI.Deleted)
+                if (oLI.Canceled != CanceledStatus.Canceled && !oLI.Deleted)
                 {
                     allCanceledDeleted = false;
                     break;
@@ -824,7 +823,7 @@ namespace ZALDETIA.HelperClasses
                 if (lim.ContractAdjustment) { return false; }
 
                 //S& Less Outbound
-                if (lim.ReturnLIM != ReturnLIMTypes.NotReturn)
+                if (lim.ReturnLIM != ReturnLIMTypes.None)
                 {
                     // For a dealer vendor line only a return with no source master is deletable;
                     // any other return type is blocked.
@@ -837,7 +836,7 @@ namespace ZALDETIA.HelperClasses
             else if (lim.IsLocked || lim.MissingPK)
             {
                 var canDelete = true;
-                if (!lim.ContractAdjustment && lim.ReturnLIM == ReturnLIMTypes.NotReturn) { canDelete = false; }
+                if (!lim.ContractAdjustment && lim.ReturnLIM == ReturnLIMTypes.None) { canDelete = false; }
 
                 //We dont want to prompt the user, because it will be a cancelfee if appropriate, but we need to make sure that it isn't being blocked.
                 if (!canDelete)
@@ -917,7 +916,7 @@ namespace ZALDETIA.HelperClasses
         internal static bool LineItemCanBeDeleted(clsLineItem li, clsUser user)
         {
             //installable line
-            if (li.Installable == Installable.Yes)
+            if (li.Installable == Installable.Installable)
                 return false;
 
             switch (li.ConfiguratorType)
@@ -935,7 +934,7 @@ namespace ZALDETIA.HelperClasses
                     if (li.UserContext != user.UserContext)
                     {
                         if (li.ConfiguratorType == ConfiguratorTypes.Service ||
-                            li.ConfiguratorType == ConfiguratorTypes.Charge)
+                            li.ConfiguratorType == ConfiguratorTypes.ChargeLine)
                         {
                             return false;
                         }
@@ -1024,7 +1023,7 @@ namespace ZALDETIA.HelperClasses
         {
             var isChargeLine = (line.ConfiguratorID == Guid.Empty &&
                                  line.LineItems.Count == 1 &&
-                                 ((clsLineItem)line.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Charge);
+                                 ((clsLineItem)line.LineItems[0]).ConfiguratorType == ConfiguratorTypes.ChargeLine);
 
             return isChargeLine;
         }
@@ -1397,7 +1396,7 @@ namespace ZALDETIA.HelperClasses
 
                 foreach (PKVersionInfo aPKVersionInfo in PKVersionList)
                 {
-                    if (aPKVersionInfo.PKVersion == PKVersion)
+                    if (aPKVersionInfo.Version == PKVersion)
                     {
                         ServerVersionExists = true;
                         if (aPKVersionInfo.Archived == false)

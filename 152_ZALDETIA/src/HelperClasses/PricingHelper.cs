@@ -252,7 +252,7 @@ namespace ZALDETIA.HelperClasses
                         #region 2856
                         // Contract adjustments and return lines are left unpriced. Dealer-vendor
                         // lines are repriced only when they use vendor-independent pricing.
-                        if (!objLim.ContractAdjustment && objLim.ReturnLIM == ReturnLIMTypes.NoCharge)
+                        if (!objLim.ContractAdjustment && objLim.ReturnLIM == ReturnLIMTypes.None)
                         {
                             if (!objLim.IsDealerVendorLine || objLim.VendorIndependentPricing)
                             {
@@ -308,7 +308,7 @@ namespace ZALDETIA.HelperClasses
                 for (int intCounter = 0; intCounter < quote.LineItemMasters.Count; intCounter++)
                 {
                     var objLim = quote.LineItemMasters[intCounter];
-                    bool toBeUpdated = !objLim.ContractAdjustment && objLim.ReturnLIM == ReturnLIMTypes.NoCharge && (!objLim.IsDealerVendorLine || objLim.VendorIndependentPricing);
+                    bool toBeUpdated = !objLim.ContractAdjustment && objLim.ReturnLIM == ReturnLIMTypes.None && (!objLim.IsDealerVendorLine || objLim.VendorIndependentPricing);
                     if (quoteDiscountPresent)
                     {
                         // Lines that came from a quote template keep their prices when a quote
@@ -385,7 +385,7 @@ namespace ZALDETIA.HelperClasses
                     }
                 }
 
-                if (!objLim.ContractAdjustment && objLim.ReturnLIM == ReturnLIMTypes.NoCharge)
+                if (!objLim.ContractAdjustment && objLim.ReturnLIM == ReturnLIMTypes.None)
                 {
                     if (!objLim.IsDealerVendorLine || objLim.VendorIndependentPricing)
                     {
@@ -446,7 +446,7 @@ namespace ZALDETIA.HelperClasses
             //10712
             QuoteBasedPricing.CalculateSetupCharges(quote, customerDiscount, appObject, programmingPoints);
 
-            programmingPoints.CalculateQuoteClientMarkupSetupCharge(quote, appObject);
+            programmingPoints.CalculateQuoteClientMarkupSetupCharge(quote, appObject, null);
             programmingPoints.CalculatePKCustomSetupCharge(quote, appObject);
             var oQPP = appObject.GetQuotePricingParams(quote);
             Pricing.ProcessQuoteTotals(quote, oQPP);
@@ -557,7 +557,7 @@ namespace ZALDETIA.HelperClasses
             bool serviceOrderEnabled = appConfig != null && appConfig.ServiceOrderEnabled;
             bool applyDealerTaxToServiceOrderLines = appConfig != null && appConfig.ApplyDealerTaxToServiceOrderLines;
             bool disableUpdateNewTaxCodeRatesToQuote = appConfig != null && appConfig.DisableUpdateNewTaxCodeRatesToQuote;
-            AllowVendorIndependentPricingChanges allowVendorIndependentPricingChanges = appConfig != null ? appConfig.AllowVendorIndependentPricingChanges : AllowVendorIndependentPricingChanges.No;
+            AllowVendorIndependentPricingChanges allowVendorIndependentPricingChanges = appConfig != null ? appConfig.AllowVendorIndependentPricingChanges : AllowVendorIndependentPricingChanges.Never;
    
             var taxFieldTypeValues = new List<KeyValuePair<TaxFieldTypes, double>>();
 
@@ -569,7 +569,7 @@ namespace ZALDETIA.HelperClasses
             {
                 changeTaxCode = true;
                 quote.ClientTaxCodeID = taxCode;
-                if (allowVendorIndependentPricingChanges != AllowVendorIndependentPricingChanges.No)
+                if (allowVendorIndependentPricingChanges != AllowVendorIndependentPricingChanges.Never)
                 {
                     foreach (clsLineItemMaster lim in quote.LineItemMasters)
                     {
@@ -587,24 +587,15 @@ namespace ZALDETIA.HelperClasses
                 // forced. New rates with the same code are ignored.
                 if (changeTaxCode)
                 {
-                    taxFieldTypeValues.Add(new KeyValuePair<TaxFieldTypes,double>(TaxFieldTypes.Tax1, newTax1));
-                    taxFieldTypeValues.Add(new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.Tax2, newTax2));
-                    updatedTaxPortions |= Pricing.UpdateTaxes(
-                        taxFieldTypeValues, 
-                        restrictToDealerSetItems: false, 
-                        quote, 
-                        newTaxCode: taxCode, 
-                        installationLinesEnabled: installationLinesEnabled, 
-                        serviceOrderEnabled: serviceOrderEnabled, 
-                        autoUpdateInstalltionLineTaxes: appConfig.AutoUpdateInstalltionLineTaxes, 
-                        applyDealerTaxToServiceOrderLines: applyDealerTaxToServiceOrderLines,
-                        disableUpdateNewTaxCodeRatesToQuote: disableUpdateNewTaxCodeRatesToQuote
-                    );
+                    taxFieldTypeValues.Add(new KeyValuePair<TaxFieldTypes,double>(TaxFieldTypes.CustomerTax1, newTax1));
+                    taxFieldTypeValues.Add(new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.CustomerTax2, newTax2));
+                    updatedTaxPortions |= Pricing.UpdateTaxes(taxFieldTypeValues, false, quote, Guid.Empty, taxCode, installationLinesEnabled, serviceOrderEnabled,
+                        appConfig.AutoUpdateInstalltionLineTaxes, applyDealerTaxToServiceOrderLines, disableUpdateNewTaxCodeRatesToQuote);
                     foreach (SetupCharge setupCharges in quote.SetupCharges)
                     {
                         // The non-short-circuit | makes every setup charge update, even after an
                         // earlier one reported a change.
-                        updatedTaxPortions = updatedTaxPortions | Pricing.UpdateTaxField(taxFieldTypeValues, setupCharges);
+                        updatedTaxPortions = updatedTaxPortions | Pricing.UpdateTaxField(taxFieldTypeValues, setupCharges, false);
                     }
                     // Set the preferences
                     quote.Preferences = clsQuotation.GeneratePreferencesXML(
@@ -646,38 +637,29 @@ namespace ZALDETIA.HelperClasses
                 if ((quote.Tax3 != newTax1) || changeTaxCode)
                 {
                     quote.Tax3 = newTax1;
-                    taxFieldTypeValues.Add(new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.Tax3, quote.Tax3));
+                    taxFieldTypeValues.Add(new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.DealerTax1, quote.Tax3));
                     updatedTaxes = true;
                 }
                 if ((quote.Tax4 != newTax2) || changeTaxCode)
                 {
                     quote.Tax4 = newTax2;
-                    taxFieldTypeValues.Add(new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.Tax4, quote.Tax4));
+                    taxFieldTypeValues.Add(new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.DealerTax2, quote.Tax4));
                     updatedTaxes = true;
                 }
 
                 if (updatedTaxes)
                 {
-                    updatedTaxPortions |= Pricing.UpdateTaxes(
-                        taxFieldTypeValues, 
-                        restrictToDealerSetItems: false, 
-                        quote, 
-                        newTaxCode: taxCode,
-                        installationLinesEnabled: installationLinesEnabled,
-                        serviceOrderEnabled: serviceOrderEnabled,
-                        autoUpdateInstalltionLineTaxes: appConfig.AutoUpdateInstalltionLineTaxes,
-                        applyDealerTaxToServiceOrderLines: applyDealerTaxToServiceOrderLines,
-                        disableUpdateNewTaxCodeRatesToQuote: disableUpdateNewTaxCodeRatesToQuote
-                     );
+                    updatedTaxPortions |= Pricing.UpdateTaxes(taxFieldTypeValues, false, quote, Guid.Empty, taxCode, installationLinesEnabled, serviceOrderEnabled,
+                        appConfig.AutoUpdateInstalltionLineTaxes, applyDealerTaxToServiceOrderLines, disableUpdateNewTaxCodeRatesToQuote);
                     // Only the fields that changed are sent to setup charges. Quote Tax3 goes to
                     // dealer tax 1 and Tax4 to dealer tax 2.
                     foreach (KeyValuePair<TaxFieldTypes, double> taxFieldValue in taxFieldTypeValues)
                     {
-                        if(taxFieldValue.Key == TaxFieldTypes.Tax3)
+                        if(taxFieldValue.Key == TaxFieldTypes.DealerTax1)
                         {
                             updatedTaxPortions |= quote.SetupCharges.SetDealerTax1(quote.Tax3);
                         }
-                        else if (taxFieldValue.Key == TaxFieldTypes.Tax4)
+                        else if (taxFieldValue.Key == TaxFieldTypes.DealerTax2)
                         {
                             updatedTaxPortions |= quote.SetupCharges.SetDealerTax2(quote.Tax4);
                         }

@@ -42,7 +42,7 @@ namespace ZALDETIA.HelperClasses
             // message, caption and lock status. Reordering branches changes which message a user
             // sees and can change the result, because several later branches test statuses or
             // permissions that earlier ones already decided.
-            OpenedLockStatus quoteLockStatus = OpenedLockStatus.ReadWrite;
+            OpenedLockStatus quoteLockStatus = OpenedLockStatus.Normal;
 
             // Quote Template
             if ((QuoteStatus)quoteStatus == QuoteStatus.QuoteTemplate && !appObject.User.ValidateSecurity("CanEditTemplates"))
@@ -74,7 +74,7 @@ namespace ZALDETIA.HelperClasses
             }
 
             // CannotEditContractedQuotes
-            else if (appObject.User.ValidateSecurity("CannotEditContractedQuotes") && quoteStatus == QuoteStatus.QuoteContracted)
+            else if (appObject.User.ValidateSecurity("CannotEditContractedQuotes") && quoteStatus == QuoteStatus.Contracted)
             {
                 message = Strings.TheSecurityPermissionsDoNotPermitEditingContractedQuotes;
                 messageCaption = Strings.Warning;
@@ -117,7 +117,7 @@ namespace ZALDETIA.HelperClasses
             }
 
             // if the quote is a service quote and service orders are turned off
-            else if (quoteChildType == ChildQuoteTypes.ServiceQuote && !QuoteServiceOrderHelper.AllowServiceOrders(appObject))
+            else if (quoteChildType == ChildQuoteTypes.ServiceOrder && !QuoteServiceOrderHelper.AllowServiceOrders(appObject))
             {
                 message = Strings.TheQuoteIsAServiceQuoteAndHasBeenMarkedAsReadOnly;
                 messageCaption = Strings.Notification;
@@ -127,7 +127,7 @@ namespace ZALDETIA.HelperClasses
 
             // QuoteInOrderWaitingAck or a quote in the order workflow queue
             else if (quoteStatus == QuoteStatus.QuoteInOrderWaitingAck ||
-                     (quoteStatus != QuoteStatus.QuoteCanceled && quoteWorkflowQueueStatus > 0 && appObject.User.ValidateSecurity("OrderStartWorkflow")))
+                     (quoteStatus != QuoteStatus.Canceled && quoteWorkflowQueueStatus > 0 && appObject.User.ValidateSecurity("OrderStartWorkflow")))
             {
                 // A user with ReOrderQuote leaves this branch with ReadWrite. Because this is an
                 // else-if chain, no later status rule is evaluated for such a quote.
@@ -135,7 +135,7 @@ namespace ZALDETIA.HelperClasses
                 {
                     // Do nothing if the user can reorder
                 }
-                else if (quoteStatus == QuoteStatus.QuoteDeleted) // This scenario should not occur in normal circumstances
+                else if (quoteStatus == QuoteStatus.Deleted) // This scenario should not occur in normal circumstances
                 {
                     message = Strings.ThisQuoteHasBeenDeletedAnyChangesYouMakeWillNotBeAbleToBeSavedThisQuoteIsReadOnly;
                     messageCaption = Strings.Notification;
@@ -153,7 +153,7 @@ namespace ZALDETIA.HelperClasses
                     quoteLockStatus = OpenedLockStatus.ReadOnly;
                 }
             }
-            else if (quoteStatus == QuoteStatus.QuoteCanceled)
+            else if (quoteStatus == QuoteStatus.Canceled)
             {
                 // DateTime.MinValue means the quote was never ordered, so the "quote canceled"
                 // wording is used. Any other date means it was ordered and the "order canceled"
@@ -240,7 +240,7 @@ namespace ZALDETIA.HelperClasses
                 }
             }
             else if (quoteStatus == QuoteStatus.QuoteAcknowledged || quoteStatus == QuoteStatus.CustomQuoteStatus1 ||
-                     quoteStatus == QuoteStatus.QuoteRejected || quoteStatus == QuoteStatus.QuoteDeleted && !appObject.AppConfig.DoNotInferOrderedFromDeleted ||
+                     quoteStatus == QuoteStatus.Rejected || quoteStatus == QuoteStatus.Deleted && !appObject.AppConfig.DoNotInferOrderedFromDeleted ||
                      quoteStatus == QuoteStatus.QuoteAPIRejected || quoteStatus == QuoteStatus.QuoteVendorPricing)
             {
                 message = appObject.User.ValidateSecurity("ModifyReadOnlyQuotes") ? Strings.ThisQuoteHasBeenOrderedAndIsReadOnlyButDueToSecuritySettingsYouAreAbleToEditTheQuote : Strings.ThisQuoteHasBeenOrderedAndIsReadOnlyYouWillNotBeAbleToMakeOrSaveChanges;
@@ -248,7 +248,7 @@ namespace ZALDETIA.HelperClasses
 
                 quoteLockStatus = OpenedLockStatus.ReadOnly;
             }
-            else if (quoteStatus == QuoteStatus.QuoteDeleted && appObject.AppConfig.DoNotInferOrderedFromDeleted)
+            else if (quoteStatus == QuoteStatus.Deleted && appObject.AppConfig.DoNotInferOrderedFromDeleted)
             {
                 message = Strings.ThisQuoteHasBeenDeletedAnyChangesYouMakeWillNotBeAbleToBeSavedThisQuoteIsReadOnly;
                 messageCaption = Strings.Notification;
@@ -262,7 +262,7 @@ namespace ZALDETIA.HelperClasses
 
                 quoteLockStatus = OpenedLockStatus.ReadOnly;
             }
-            else if (quoteStatus == QuoteStatus.QuoteCertified)
+            else if (quoteStatus == QuoteStatus.Certified)
             {
                 message = Strings.ThisQuoteHasBeenCertifiedCertainChangesWillRequireYouToRecertifyTheQuotation;
                 messageCaption = Strings.Notification;
@@ -284,14 +284,14 @@ namespace ZALDETIA.HelperClasses
                 messageCaption = Strings.Notification;
                 quoteLockStatus = OpenedLockStatus.ReadOnly;
             }
-            else if (quoteStatus == QuoteStatus.QuotePendingBooking)
+            else if (quoteStatus == QuoteStatus.PendingBooked)
             {
                 message = Strings.ThisQuoteIsPendingBookingAnyChangesYouMakeWillNotBeAbleToBeSavedThisQuoteIsReadOnly;
                 messageCaption = Strings.Notification;
 
                 quoteLockStatus = OpenedLockStatus.ReadOnly;
             }
-            else if (quoteStatus == QuoteStatus.QuoteVerificationPending)
+            else if (quoteStatus == QuoteStatus.PendingVerification)
             {
                 // Manufacturers may always edit quotes pending verification. Others are locked.
                 if (!appObject.User.Manufacturer)
@@ -368,7 +368,7 @@ namespace ZALDETIA.HelperClasses
 
             switch (quoteStatus)
             {
-                case QuoteStatus.QuoteCanceled:
+                case QuoteStatus.Canceled:
                     // This blocks un-canceling through a save: a quote that was canceled and is
                     // now marked not canceled cannot be saved.
                     if (previousCanceledStatus == CanceledStatus.Canceled && newCanceledStatus == CanceledStatus.NotCanceled)
@@ -377,7 +377,7 @@ namespace ZALDETIA.HelperClasses
                     }
                     break;
                 // Archived quotes can never be saved.
-                case QuoteStatus.QuoteArchived:
+                case QuoteStatus.Archived:
                     qcbs = false;
                     break;
             }

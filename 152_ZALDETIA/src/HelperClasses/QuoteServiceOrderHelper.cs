@@ -20,7 +20,7 @@ namespace ZALDETIA.HelperClasses
                 var dataAccess = AppObject.DataAccess;
 
                 oQuote.BrandsAllowed = dataAccess.GetBrandsAllowed(AppObject.AppConfig.BrandFilter,
-                    AppObject.User.UserID, oQuote.ClientID, applyClientFiltering: true);
+                    AppObject.User.UserID, oQuote.ClientID, true);
 
                 // In Allowed mode the quote only records the allowed brands. Every other non-None
                 // mode also locks lines whose brands are not among the user's brand IDs.
@@ -112,7 +112,7 @@ namespace ZALDETIA.HelperClasses
         public static bool UpdateWarrantiesForServiceOrderQuotes(clsApplicationObject AppObject, clsQuotation ParentQuote, clsQuotation ChildQuote,
             AProgrammingPoints ProgrammingPoints)
         {
-            var parentLineData = new UpdateLineItemWarrantiesData(null, AppObject, ParentQuote, null, WarrantyUpdateContext.Quote);
+            var parentLineData = new UpdateLineItemWarrantiesData(null, AppObject, ParentQuote, null, WarrantyUpdateContext.ForQuote, false);
 
             var success = ProgrammingPoints.UpdateAllLineItemWarranties(parentLineData);
 
@@ -137,7 +137,7 @@ namespace ZALDETIA.HelperClasses
                         {
                             // This variable now holds the child line's data, not the parent's. The
                             // cloned line context applies the date found from the parent.
-                            parentLineData = new UpdateLineItemWarrantiesData(lineItem, AppObject, ChildQuote, oChildLIM, WarrantyUpdateContext.ClonedLineItem);
+                            parentLineData = new UpdateLineItemWarrantiesData(lineItem, AppObject, ChildQuote, oChildLIM, WarrantyUpdateContext.ClonedLineItem, false);
                             parentLineData.SetWarrantyDate(warrantyDate);
                             success &= ProgrammingPoints.UpdateLineItemWarranties(parentLineData);
                             //Call to update service warranty on new line 
@@ -269,7 +269,7 @@ namespace ZALDETIA.HelperClasses
                     // A Self vendor means the line is serviced in-house. Its prices are set to
                     // zero and locked at every level so that repricing does not bring back a
                     // charge.
-                    if (appObject.VendorDefinitionList.GetVendor(vendor).Type == DealerVendorType.Self)
+                    if (appObject.VendorDefinitionList.GetVendor(vendor).Type == DealerVendorType.Own)
                     {
                         childLIM.DMSServicePlaceholder = true;
                         foreach (clsLineItem li in childLIM.LineItems)

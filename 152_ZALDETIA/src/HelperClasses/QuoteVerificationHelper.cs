@@ -174,7 +174,7 @@ namespace ZALDETIA.HelperClasses
                 // statuses where the FilterStatusType is not 'Workflow Status Order' 
                 // (a.k.a does not follow a workflow group -- a.k.a NOT in a group)
                 if (status.StatusOrder == HighestWFGroupStatusOrder + 1 && 
-                    status.StatusType == (int)WorkflowStatusTypes.Workflow) 
+                    status.StatusType == (int)WorkflowStatusType.Workflow) 
                     continue;
 
                 wslGrid.Add(status);
@@ -325,7 +325,7 @@ namespace ZALDETIA.HelperClasses
                 if (bActionCompleted && !ReadOnly)
                 {
                     // All the line items for this quote were successfully completed
-                    Quote.QuoteVerificationStatus = QuoteVerificationStatuses.Completed;
+                    Quote.QuoteVerificationStatus = QuoteVerificationStatuses.Complete;
                     Quote.QuoteVerificationCompletedUserID = User.UserID;
                     Quote.QuoteVerificationStatusModifiedUserID = User.UserID;
 
@@ -340,13 +340,13 @@ namespace ZALDETIA.HelperClasses
                         // null check.
                         switch (PendAction)
                         {
-                            case QuoteVerificationPendingActions.Certify:
+                            case QuoteVerificationPendingActions.CertifyQuote:
                                 bSuccess = m_delCertifyQuote(Quote);
                                 break;
-                            case QuoteVerificationPendingActions.Engineer:
+                            case QuoteVerificationPendingActions.EngineerQuote:
                                 bSuccess = m_delEngineerQuote(Quote);
                                 break;
-                            case QuoteVerificationPendingActions.Order:
+                            case QuoteVerificationPendingActions.OrderQuote:
                                 bSuccess = m_delOrderQuote(Quote);
                                 break;
                         }
@@ -360,7 +360,7 @@ namespace ZALDETIA.HelperClasses
                             {
                                 // Assumes that every completed line item master has at least one
                                 // line item, because element 0 is read without a check.
-                                m_oRDASql.AddLineItemMasterVerificationHoldHistory(Quote.QuotationID, oLIM.oLIM.LineItems[0].LineItemID, m_oAppObj.User.UserID, oLIM.oLIM.NumberForDisplay, oLIM.oLIM.LineItems[0].Number);
+                                m_oRDASql.AddLineItemMasterVerificationHoldHistory(Quote.QuotationID, ((clsLineItem)oLIM.oLIM.LineItems[0]).LineItemID, m_oAppObj.User.UserID, oLIM.oLIM.NumberForDisplay, ((clsLineItem)oLIM.oLIM.LineItems[0]).Number);
                             }
 
                             // Updates the verification hold to completed, posts a noficiation and sends out the verification hold completed report
@@ -374,7 +374,7 @@ namespace ZALDETIA.HelperClasses
 
                             // No completion report is sent when the pending action is an order,
                             // even if the setting is on.
-                            if (PendAction != QuoteVerificationPendingActions.Order && m_oAppConfig.SendReportOnVerificationHoldCompletion)
+                            if (PendAction != QuoteVerificationPendingActions.OrderQuote && m_oAppConfig.SendReportOnVerificationHoldCompletion)
                             {
                                 // Then send the email
                                 QuoteVerificationReportInfo VerificationReportInfo = new QuoteVerificationReportInfo(m_oAppObj, Quote, m_oAppConfig.QuoteVerificationHoldCompletionReport);
@@ -427,7 +427,7 @@ namespace ZALDETIA.HelperClasses
                                 // originals. The partial path commits the completed lines instead
                                 // of rolling them back.
                                 m_oRDASql.SetLineItemMasterVerificationStatusFields(oLIM.oLIM.LineItemMasterID, oLIM.oLIM.QuoteVerificationStatus, oLIM.oLIM.QuoteVerificationStatusModifiedUserID, oLIM.oLIM.QuoteVerificationCompletedUserID);
-                                m_oRDASql.AddLineItemMasterVerificationHoldHistory(Quote.QuotationID, oLIM.oLIM.LineItems[0].LineItemID, m_oAppObj.User.UserID, oLIM.oLIM.NumberForDisplay, oLIM.oLIM.LineItems[0].Number);
+                                m_oRDASql.AddLineItemMasterVerificationHoldHistory(Quote.QuotationID, ((clsLineItem)oLIM.oLIM.LineItems[0]).LineItemID, m_oAppObj.User.UserID, oLIM.oLIM.NumberForDisplay, ((clsLineItem)oLIM.oLIM.LineItems[0]).Number);
                             }
                         }
                     }
@@ -447,7 +447,7 @@ namespace ZALDETIA.HelperClasses
                         foreach (LineStatusWrapper oLIM in alLimsCompletedWrapper)
                         {
                             m_oRDASql.SetLineItemMasterVerificationStatusFields(oLIM.oLIM.LineItemMasterID, oLIM.oLIM.QuoteVerificationStatus, oLIM.oLIM.QuoteVerificationStatusModifiedUserID, oLIM.oLIM.QuoteVerificationCompletedUserID);
-                            m_oRDASql.AddLineItemMasterVerificationHoldHistory(Quote.QuotationID, oLIM.oLIM.LineItems[0].LineItemID, m_oAppObj.User.UserID, oLIM.oLIM.NumberForDisplay, oLIM.oLIM.LineItems[0].Number);
+                            m_oRDASql.AddLineItemMasterVerificationHoldHistory(Quote.QuotationID, ((clsLineItem)oLIM.oLIM.LineItems[0]).LineItemID, m_oAppObj.User.UserID, oLIM.oLIM.NumberForDisplay, ((clsLineItem)oLIM.oLIM.LineItems[0]).Number);
                         }
                     }
                 }
@@ -473,7 +473,7 @@ namespace ZALDETIA.HelperClasses
             // The order of these tests decides the result. A completed quote never needs
             // verification, and server mode always returns false. Otherwise the internal or
             // external setting must be on before the per-action setting is even read.
-            if (Quote.QuoteVerificationStatus == QuoteVerificationStatuses.Completed || 
+            if (Quote.QuoteVerificationStatus == QuoteVerificationStatuses.Complete || 
                 m_eMode == QuoteVerificationMode.Server || 
                 Internal && !m_oAppConfig.RequireQuoteVerificationForInternalUsers ||
                 !Internal && !m_oAppConfig.RequireQuoteVerificationForExternalUsers)
@@ -510,7 +510,7 @@ namespace ZALDETIA.HelperClasses
 
             // If the quote is completed for verification, then just return the quote as not needing to be verified
             // This way all the line intems don't have to switch states
-            if (Quote.QuoteVerificationStatus == QuoteVerificationStatuses.Completed)
+            if (Quote.QuoteVerificationStatus == QuoteVerificationStatuses.Complete)
             {
                 return false;
             }
@@ -611,13 +611,13 @@ namespace ZALDETIA.HelperClasses
             switch (PendingStatus)
             {
                 case QuoteStatus.Certify:
-                    ePendingAction = QuoteVerificationPendingActions.Certify;
+                    ePendingAction = QuoteVerificationPendingActions.CertifyQuote;
                     break;
                 case QuoteStatus.Engineer:
-                    ePendingAction = QuoteVerificationPendingActions.Engineer;
+                    ePendingAction = QuoteVerificationPendingActions.EngineerQuote;
                     break;
                 case QuoteStatus.Order:
-                    ePendingAction = QuoteVerificationPendingActions.Order;
+                    ePendingAction = QuoteVerificationPendingActions.OrderQuote;
                     break;
                 default:
                     return false;
@@ -659,11 +659,11 @@ namespace ZALDETIA.HelperClasses
         private LineCompletedStatus SetLineItemMasterComplete(clsLineItemMaster oLIM, List<int> alBrands)
         {
             LineCompletedStatus Retval = LineCompletedStatus.Failed;
-            if (oLIM.QuoteVerificationStatus != QuoteVerificationStatuses.Completed)
+            if (oLIM.QuoteVerificationStatus != QuoteVerificationStatuses.Complete)
             {
                 if (alBrands == null || oLIM.BrandID == 0 || alBrands.Contains(oLIM.BrandID))
                 {
-                    oLIM.QuoteVerificationStatus = QuoteVerificationStatuses.Completed;
+                    oLIM.QuoteVerificationStatus = QuoteVerificationStatuses.Complete;
                     oLIM.QuoteVerificationCompletedUserID = m_oAppObj.User.UserID;
                     oLIM.QuoteVerificationStatusModifiedUserID = m_oAppObj.User.UserID;
                     Retval = LineCompletedStatus.Yes;

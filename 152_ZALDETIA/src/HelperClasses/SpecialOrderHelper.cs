@@ -74,7 +74,7 @@ public class SpecialOrderHelper
                 else if (line.specialOrderStatus != SpecialOrderStatus.ResubmitEngineering
                          && line.specialOrderStatus != SpecialOrderStatus.InEngineering
                          && lineItemMaster.LastEngineeringTime != DateTime.MinValue
-                         && line.Canceled != CanceledStatus.CanceledByUser)
+                         && line.Canceled != CanceledStatus.Canceled)
                 {
                     return false;
                 }
@@ -366,7 +366,7 @@ public class SpecialOrderHelper
                 WorkflowHelperShared.CancelLineItemMasterEngineering(quote.QuoteWFInfo, newLIM, quote, appObject, null, null);
                 // The workflow may report engineering finished once this master is canceled, which
                 // moves the quote out of Engineering below.
-                WorkflowHelperShared.CheckEngineeringComplete(quote.QuoteWFInfo, null, ref finishedEngineering, quote, appObject);
+                WorkflowHelperShared.CheckEngineeringComplete(quote.QuoteWFInfo, null, ref finishedEngineering, quote, appObject, null, null);
             }
 
             RemoveSpecialOrderApproval(newLIM, quote, appObject, true);

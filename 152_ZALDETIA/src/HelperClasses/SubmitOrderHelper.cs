@@ -174,7 +174,7 @@ namespace ZALDETIA.HelperClasses {
 								break;
 
 							case QuoteStatus.Shipped:
-								if (quote.PreviousCancelledStatus == CanceledStatus.Cancelled && quote.Cancled == CanceledStatus.NotCancelled && appObject.User.ValidateSecurity("order")) {
+								if (quote.PreviousCancelledStatus == CanceledStatus.Canceled && quote.Cancled == CanceledStatus.NotCanceled && appObject.User.ValidateSecurity("order")) {
 									ApplyLineColorToOrderEnabled(appObject, quote, ref result, ref disableOrder);
 								}
 								break;
@@ -473,7 +473,7 @@ namespace ZALDETIA.HelperClasses {
 				foreach (clsLineItem l in lim.LineItems) {
 					if (LineItemHelper.UseShipDateForLine(appObject, l)) {
 						if (l.ShipDate != DateTime.MinValue) {
-							if (l.productionStatus == ProductionStatus.UnLocked && (l.ConfiguratorType == ConfiguratorTypes.Configurator || l.ConfiguratorType == ConfiguratorTypes.NewModel || l.ConfiguratorType == ConfiguratorTypes.NoConfigurator || l.ConfiguratorType == ConfiguratorTypes.FlatMaterial)) {
+							if (l.productionStatus == ProductionStatus.Unlocked && (l.ConfiguratorType == ConfiguratorTypes.Configurator || l.ConfiguratorType == ConfiguratorTypes.NewModel || l.ConfiguratorType == ConfiguratorTypes.NoConfigurator || l.ConfiguratorType == ConfiguratorTypes.FlatMaterial)) {
 								// The earliest allowed date is today plus the configured number of
 								// days, raised to the lead time for priced configurator lines. For
 								// example, with 5 days and a lead time of 12, the earliest allowed
@@ -529,7 +529,7 @@ namespace ZALDETIA.HelperClasses {
 
 		public static bool NeedRunLeadTimeForShipDate(clsApplicationObject appObject, clsQuotation quote, clsLineItem line) {
 			if (appObject.AppConfig.UseShipDateRestrictions) {
-				if ((appObject.AppConfig.ShipDateRestrictionOnLeadTimes && line.ConfiguratorType == ConfiguratorTypes.Configurator && !line.IsPKGenerated && line.LeadTime == -1 && line.Canceled == CanceledStatus.NotCancelled) || ((appObject.AppConfig.ShipDateRestrictionOnInsufficientInventory || appObject.AppConfig.ShipDateRestrictionOnExceededProductionCapacity || appObject.AppConfig.UseShippingCalendar) && quote.ShipDateLocked)) {
+				if ((appObject.AppConfig.ShipDateRestrictionOnLeadTimes && line.ConfiguratorType == ConfiguratorTypes.Configurator && !line.IsPKGenerated && line.LeadTime == -1 && line.Canceled == CanceledStatus.NotCanceled) || ((appObject.AppConfig.ShipDateRestrictionOnInsufficientInventory || appObject.AppConfig.ShipDateRestrictionOnExceededProductionCapacity || appObject.AppConfig.UseShippingCalendar) && quote.ShipDateLocked)) {
 					// A rush quote skips these restrictions when the configuration setting or the
 					// user permission allows it.
 					if (!appObject.AppConfig.RushOverridesShipDateRestrictions && !appObject.User.ValidateSecurity("RushOverridesShipDateRestrictions") || !quote.Rush) {
@@ -709,7 +709,7 @@ namespace ZALDETIA.HelperClasses {
 				}
 
 				if (rc) {
-					var lim = quote.LineItemMasters.GetLineWithDuplicateID();
+					var lim = quote.LineItemMasters.GetLineWithDuplicateID(new HashSet<Guid>(), new HashSet<Guid>());
 					if (lim != null) {
 						rc = false;
 						var text = string.Format(ZALDETIA.HelperClasses.Resources.Strings.DuplicateLineIDErrorMessage,
@@ -956,7 +956,7 @@ namespace ZALDETIA.HelperClasses {
 					// Inactive or deleted clients are blocked unless the user holds the override
 					// permission, in which case they get a warning they can reject.
 					StatusTypes status = appObject.DataAccess.GetClientStatus(quote.ClientID);
-					if (status == StatusTypes.Inactive || status == StatusTypes.Del) {
+					if (status == StatusTypes.Inactive || status == StatusTypes.Deleted) {
 						if (appObject.User.ValidateSecurity("AllowInactiveOrDeletedClientsToOrder")) {
 							yield return new InvalidQuoteMessage(result, String.Format(ZALDETIA.HelperClasses.Resources.Strings.AllowInactiveClientsToOrder, appObject.AppConfig.SystemNameClientSingular), ErrorTypes.Warning, false);
 							rc = result.IsValid;
@@ -1162,7 +1162,7 @@ namespace ZALDETIA.HelperClasses {
 						if (li.StartShipDate == DateTime.MinValue && li.StopShipDate == DateTime.MinValue) {
 							continue;
 						}
-						if (li.Canceled == CanceledStatus.Cancelled || li.Deleted) {
+						if (li.Canceled == CanceledStatus.Canceled || li.Deleted) {
 							continue;
 						}
 						if (li.POLineItem != null && li.POLineItem.OrderQty <= 0) {
@@ -1216,7 +1216,7 @@ namespace ZALDETIA.HelperClasses {
 				else {
 					if (appObject.RemoteDataAccess.WillQuoteExceedClientCreditLimit(quote.ClientID, quote.QuotationID, quote.GetTotalDealerPrice(appObject.AppConfig.PackingChargeIncludedInHandling, appObject.AppConfig.PackingChargeIncludeQuantity),
 						quote.CashDepositsTotal(appObject.AppConfig.IncludeIncompletePaymentsInTotals), false, appObject.AppConfig.CheckOutstandingQuotesInCreditLimitChecks,
-						appObject.AppConfig.DeductCashDepositsInCreditCheck, appObject.AppConfig.DeductCreditMemosInCreditCheck, out exceedsCreditLimit, appObject.AppConfig.PackingChargeIncludedInHandling, appObject.AppConfig.PackingChargeIncludeQuantity) != WeltaRia.WebCommon.ReturnCodes.rcStatusOK) {
+						appObject.AppConfig.DeductCashDepositsInCreditCheck, appObject.AppConfig.DeductCreditMemosInCreditCheck, out exceedsCreditLimit, appObject.AppConfig.PackingChargeIncludedInHandling, appObject.AppConfig.PackingChargeIncludeQuantity) != WeltaRia.WebCommon.ReturnCodes.Success) {
 
 						// This applies only to the older remote access, which reports failure
 						// through its return code. In that case exceedsCreditLimit is not used.
@@ -1275,7 +1275,7 @@ namespace ZALDETIA.HelperClasses {
 			bool rc = true;
 
 			foreach (clsLineItem line in lines) {
-				if (line.SpecialOrderUnit && line.SpecialOrderChangesNotApproved != null && line.SpecialOrderChangesNotApproved.Trim().Length > 0 && !line.Deleted && line.Canceled != CanceledStatus.Cancelled) {
+				if (line.SpecialOrderUnit && line.SpecialOrderChangesNotApproved != null && line.SpecialOrderChangesNotApproved.Trim().Length > 0 && !line.Deleted && line.Canceled != CanceledStatus.Canceled) {
 					rc = false;
 					break;
 				}
@@ -1304,7 +1304,7 @@ namespace ZALDETIA.HelperClasses {
 						}
 
 						// Deleted and cancelled special-order lines never require engineering.
-						if (line.Deleted || line.Canceled == CanceledStatus.Cancelled) {
+						if (line.Deleted || line.Canceled == CanceledStatus.Canceled) {
 							continue;
 						}
 
@@ -1327,7 +1327,7 @@ namespace ZALDETIA.HelperClasses {
 		public static bool AllLinesLockedForProduction(clsQuotation quote) {
 			foreach (clsLineItemMaster lim in quote.LineItemMasters) {
 				foreach (clsLineItem line in lim.LineItems) {
-					if (line.productionStatus == ProductionStatus.UnLocked) {
+					if (line.productionStatus == ProductionStatus.Unlocked) {
 						return false;
 					}
 				}
@@ -1580,10 +1580,10 @@ namespace ZALDETIA.HelperClasses {
 		public static CheckForUpdatesResults ShouldUpdateLinesBeforeOrder(clsApplicationObject appObject, AProgrammingPoints programmingPoints, clsQuotation quote, UpdateLocations location, bool checkServerForNewPK, out bool useCurrentPKVersion, out LineItemsOutOfDateReason reasons) {
 			List<string> messagesForSkippedLines;
 			useCurrentPKVersion = false;
-			reasons = LineItemsOutOfDateReason.NOT_OUT_OF_DATE;
+			reasons = LineItemsOutOfDateReason.None;
 
 			CheckForUpdatesResults rc;
-			if (quote.ChildType == ChildQuoteTypes.serviceOrder && appObject.AppConfig.ServiceOrdersSkipPKUpdate) {
+			if (quote.ChildType == ChildQuoteTypes.ServiceOrder && appObject.AppConfig.ServiceOrdersSkipPKUpdate) {
 				rc = CheckForUpdatesResults.SkipUpdates;
 			}
 			else if (checkServerForNewPK && programmingPoints.NewPKHasBeenReleasedForLineItems(new NewPKHasBeenReleasedForLineItemsParams(appObject, quote))) {
@@ -1616,7 +1616,7 @@ namespace ZALDETIA.HelperClasses {
 						// When certification is not visible, any quote that has been ordered, and
 						// service orders edited with their original product key, also skip the
 						// line update.
-						skipPKUpdateForThisScenario = (quote.Status == QuoteStatus.Order && appObject.AppConfig.SkipPKUpdateOnReOrder) || (quote.Status == QuoteStatus.OrderHeld && appObject.AppConfig.SkipPKUpdateOnHeldOrders) || ((appObject.AppConfig.SkipPKUpdateOnReOrder && quote.FirstOrderDate != DateTime.MinValue) || (quote.ChildType == ChildQuoteTypes.serviceOrder && appObject.AppConfig.EditServiceLinesWithOriginalPK));
+						skipPKUpdateForThisScenario = (quote.Status == QuoteStatus.Order && appObject.AppConfig.SkipPKUpdateOnReOrder) || (quote.Status == QuoteStatus.OrderHeld && appObject.AppConfig.SkipPKUpdateOnHeldOrders) || ((appObject.AppConfig.SkipPKUpdateOnReOrder && quote.FirstOrderDate != DateTime.MinValue) || (quote.ChildType == ChildQuoteTypes.ServiceOrder && appObject.AppConfig.EditServiceLinesWithOriginalPK));
 					}
 				}
 
@@ -1827,9 +1827,9 @@ namespace ZALDETIA.HelperClasses {
 							itemDescr = lim.Description;
 						}
 						else {
-							itemDescr = lim.LineItems[0].Description;
+							itemDescr = ((clsLineItem)lim.LineItems[0]).Description;
 						}
-						if (lim.UseablePermission == UseablePermissions.NotUsable) {
+						if (lim.UseablePermission == UseablePermissions.NotUseable) {
 							sb.AppendFormat(ZALDETIA.HelperClasses.Resources.Strings.LineInvalidConfiguration, lim.NumberForDisplay, itemDescr).AppendLine();
 							WeltaRia.ProgrammingPoints.OverrideProductGroupFailMessageParamInfo oProdGrpParams = new WeltaRia.ProgrammingPoints.OverrideProductGroupFailMessageParamInfo(sb.ToString(), lim);
 							if (programmingPoints != null) {

@@ -32,13 +32,13 @@ namespace ZALDETIA.HelperClasses
                 switch (oTask.Status)
                 {
                     case QuoteTaskStatuses.Completed:
-                        if (oLink.Type == WorkflowLinkTypes.Dismissing || oLink.Type == WorkflowLinkTypes.Either)
+                        if (oLink.Type == WorkflowLinkTypes.OnDismissed || oLink.Type == WorkflowLinkTypes.Always)
                         {
                             isLinkToBeReleased = true;
                         }
                         break;
                     case QuoteTaskStatuses.Dismissed:
-                        if (oLink.Type == WorkflowLinkTypes.Completing || oLink.Type == WorkflowLinkTypes.Either)
+                        if (oLink.Type == WorkflowLinkTypes.OnComplete || oLink.Type == WorkflowLinkTypes.Always)
                         {
                             isLinkToBeReleased = true;
                         }
@@ -117,7 +117,7 @@ namespace ZALDETIA.HelperClasses
             int iChange = 0;
             switch (oNote.Action)
             {
-                case NotificationActions.DueDateChange:
+                case NotificationActions.ChangeDeadline:
                     // we need to check if the target date is before today, if so, we don't change the schedule
                     if (oNote.TargetDate.Subtract(DateTime.Today).Days >= 0)
                     {
@@ -132,7 +132,7 @@ namespace ZALDETIA.HelperClasses
                     }
                     break;
 
-                case NotificationActions.EndsDateChange:
+                case NotificationActions.MoveEnd:
                     iChange = oNote.TargetDate.Subtract(oNote.OldDate).Days;
                     // The length grows or shrinks by the end-date difference. Moving the end two
                     // days earlier on a 6-day task leaves 4.
@@ -145,13 +145,13 @@ namespace ZALDETIA.HelperClasses
                     oTask.BufferDays += iChange;
                     break;
 
-                case NotificationActions.Delayed:
+                case NotificationActions.TaskOverdue:
                     oTask.Status = QuoteTaskStatuses.Delayed;
                     break;
 
                 // An unreachable task is pinned as critical, with its deadline equal to its end,
                 // and all its outgoing links are released.
-                case NotificationActions.Unreachable:
+                case NotificationActions.TaskBecomesUnreachable:
                     oTask.Status = QuoteTaskStatuses.Unreachable;
                     oTask.Priority = QuoteTaskPriorities.Critical;
                     oTask.DeadlineDay = oTask.EndDay;
@@ -169,7 +169,7 @@ namespace ZALDETIA.HelperClasses
 
             // After the whole chain is applied, remaining stored notes for a rescheduled task are
             // cleared. The extra argument is passed only on this path.
-            if (oNote.Action == NotificationActions.DueDateChange)
+            if (oNote.Action == NotificationActions.ChangeDeadline)
             {
                 oQuote.Notifications.RemoveNotificationsForTask(oNote.AffectedTask, true);
             }
@@ -189,7 +189,7 @@ namespace ZALDETIA.HelperClasses
                 // The target date is first pushed forward past any unavailable days it lands on,
                 // then the task's span is widened until the number of unavailable days inside it
                 // stops changing.
-                case NotificationActions.DueDateChange:
+                case NotificationActions.ChangeDeadline:
                     // With no unavailable dates the note is left exactly as built, so no shift or
                     // widening happens.
                     if (alUnavailableDates.Count > 0)
@@ -248,7 +248,7 @@ namespace ZALDETIA.HelperClasses
                     break;
                 // Same fixed-point search as above, measured from the task's current start over
                 // the new length (old length plus the change in end date).
-                case NotificationActions.EndsDateChange:
+                case NotificationActions.MoveEnd:
                     iNumDays = 0;
                     isRightValue = false;
                     do
@@ -301,7 +301,7 @@ namespace ZALDETIA.HelperClasses
             switch (oNote.Action)
             {
                 case NotificationActions.BufferDaysChange:
-                case NotificationActions.Delayed:
+                case NotificationActions.TaskOverdue:
                 case NotificationActions.Completed:
                     // A negative day difference means the deadline moved earlier. Zero counts as
                     // "later", so an unchanged date still goes through TaskDueLater, which only
@@ -317,7 +317,7 @@ namespace ZALDETIA.HelperClasses
                     }
                     break;
 
-                case NotificationActions.EndsDateChange:
+                case NotificationActions.MoveEnd:
                     if (oNote.TargetDate.Subtract(oNote.OldDate).Days < 0)
                     {
                         // The new end passed on includes the note's unavailable days, so children
@@ -331,7 +331,7 @@ namespace ZALDETIA.HelperClasses
                             oNote.TargetDate.AddDays(oNote.UnavailableDays), unavailableDates));
                     }
                     break;
-                case NotificationActions.DueDateChange:
+                case NotificationActions.ChangeDeadline:
                     if (oNote.TargetDate.Subtract(oNote.OldDate).Days < 0)
                     {
                         alNewNotes.AddRange(TaskStartsEarlier(oQuote, oTask, oNote.TargetDate, unavailableDates));
@@ -348,7 +348,7 @@ namespace ZALDETIA.HelperClasses
                             oNote.TargetDate.AddDays(oTask.Size - 1 + oNote.UnavailableDays), unavailableDates));
                     }
                     break;
-                case NotificationActions.Unreachable:
+                case NotificationActions.TaskBecomesUnreachable:
                     alNewNotes.AddRange(TaskBecomesUnreachable(oQuote, oTask, unavailableDates));
                     break;
             }
@@ -452,7 +452,7 @@ namespace ZALDETIA.HelperClasses
                         if (iCount != 0 || iNewUnavailableDays != 0)
                         {
                             Notification oNote = new Notification(oTask.QuoteID, oTask.QuoteNumber, oTask, oTask.Name,
-                                NotificationActions.DueDateChange, oTask.StartDate, oTask.StartDate.AddDays(iCount));
+                                NotificationActions.ChangeDeadline, oTask.StartDate, oTask.StartDate.AddDays(iCount));
                             oNote.UnavailableDays = iNewUnavailableDays;
                             alNoteList.Add(oNote);
                         }
@@ -604,7 +604,7 @@ namespace ZALDETIA.HelperClasses
                     && !oTask.IsAdHoc && oTask.Status == QuoteTaskStatuses.NotStarted)
                 {
                     Notification oNewNote = new Notification(oQuote.QuoteID, oQuote.QuoteNumber, oTask,
-                        oTask.Name, NotificationActions.Unreachable, oTask.DeadlineDate, oQuote.StartDate);
+                        oTask.Name, NotificationActions.TaskBecomesUnreachable, oTask.DeadlineDate, oQuote.StartDate);
                     alNoteList.Add(oNewNote);
                 }
                 else if (oTask.Status == QuoteTaskStatuses.NotStarted)
@@ -783,7 +783,7 @@ namespace ZALDETIA.HelperClasses
             }
 
             UpdateQuoteWorkflow(appObject, oQuote, true, false);
-            oQuote.HistoryEntries.Add(CreateQuoteHistoryEntry(oQuote.QuoteID, HistoryAction.WorkflowStart,
+            oQuote.HistoryEntries.Add(CreateQuoteHistoryEntry(oQuote.QuoteID, HistoryAction.WorkflowStarted,
                 appObject.User, "Workflow started"));
 
             SaveQuoteWFInfo(oQuote, appObject);
@@ -1360,7 +1360,7 @@ namespace ZALDETIA.HelperClasses
             else if (oTask.EndDate.Subtract(System.DateTime.Today).Days < 0)
             {
                 Notification oNote = new Notification(oQuote.QuoteID, oQuote.QuoteNumber, oTask, oTask.Name,
-                    NotificationActions.EndsDateChange, oTask.EndDate, System.DateTime.Today);
+                    NotificationActions.MoveEnd, oTask.EndDate, System.DateTime.Today);
                 alNotes.Add(oNote);
             }
 
@@ -1708,7 +1708,7 @@ namespace ZALDETIA.HelperClasses
                 }
                 else
                 {
-                    appObject.RemoteDataAccess.SaveQuote(quote, ref message, new LineItemMasterHashCodeList());
+                    appObject.RemoteDataAccess.SaveQuote(quote, ref message, new LineItemMasterHashCodeList(), false);
                 }
             }
         }
@@ -1896,11 +1896,11 @@ namespace ZALDETIA.HelperClasses
         {
             if (currentQuote != null)
             {
-                currentQuote.Status = QuoteStatus.Pending;
+                currentQuote.Status = QuoteStatus.PENDING;
             }
             else if (UseRDASQL(appObject))
             {
-                appObject.RemoteDataAccessSQL.UpdateQuoteStatus(oQuoteInfo.QuoteID, QuoteStatus.Pending);
+                appObject.RemoteDataAccessSQL.UpdateQuoteStatus(oQuoteInfo.QuoteID, QuoteStatus.PENDING);
                 appObject.RemoteDataAccessSQL.SetLastUpdateTime(oQuoteInfo.QuoteID, appObject.RemoteDataAccessSQL.GetServerTime(), "CompleteStartEngineeringTask");
                 appObject.RemoteDataAccessSQL.PostDownloadQuoteMessage(oQuoteInfo.QuoteID);
             }
@@ -2032,7 +2032,7 @@ namespace ZALDETIA.HelperClasses
                         //create a notification for this task.  The new start date would be FS old
                         // end date plus (or like) any buffer days the task has.
                         Notification oNew = new Notification(oQuote.QuoteID, oQuote.QuoteNumber, oTask,
-                            oChildTask, oChildTask.Name, NotificationActions.DueDateChange, oChildTask.StartDate,
+                            oChildTask, oChildTask.Name, NotificationActions.ChangeDeadline, oChildTask.StartDate,
                             newStartDate);
                         AdjustNotification(oQuote, oNew, alUnavailableDates);
                         // Notes whose net shift becomes zero after snapping to working days are
@@ -2061,14 +2061,14 @@ namespace ZALDETIA.HelperClasses
                 {
                     if (newEndDate.Subtract(oChildTask.StartDate).Days > 0)
                     {
-                        oNew = new Notification(oQuote.QuoteID, oQuote.QuoteNumber, oTask, oChildTask, oChildTask.Name, NotificationActions.DueDateChange, oChildTask.StartDate, newEndDate);
+                        oNew = new Notification(oQuote.QuoteID, oQuote.QuoteNumber, oTask, oChildTask, oChildTask.Name, NotificationActions.ChangeDeadline, oChildTask.StartDate, newEndDate);
                     }
                 }
                 else
                 {
                     if (newEndDate.Subtract(oChildTask.StartDate).Days >= 0)
                     {
-                        oNew = new Notification(oQuote.QuoteID, oQuote.QuoteNumber, oTask, oChildTask, oChildTask.Name, NotificationActions.DueDateChange, oChildTask.StartDate, newEndDate.AddDays(1));
+                        oNew = new Notification(oQuote.QuoteID, oQuote.QuoteNumber, oTask, oChildTask, oChildTask.Name, NotificationActions.ChangeDeadline, oChildTask.StartDate, newEndDate.AddDays(1));
                     }
                 }
                 if (oNew != null)
@@ -2109,7 +2109,7 @@ namespace ZALDETIA.HelperClasses
                             // 12 when the child now starts on day 10 moves its start back 2 days.
                             int iNewDays = newStartDate.Subtract(oParentTask.EndDate).Days;
                             Notification oNew = new Notification(oQuote.QuoteID, oQuote.QuoteNumber, oTask,
-                                oParentTask, oParentTask.Name, NotificationActions.DueDateChange, oParentTask.StartDate,
+                                oParentTask, oParentTask.Name, NotificationActions.ChangeDeadline, oParentTask.StartDate,
                                 oParentTask.StartDate.AddDays(iNewDays));
                             AdjustNotification(oQuote, oNew, alUnavailableDates);
                             if (oNew.TargetDate.Subtract(oNew.OldDate).Days != 0)
@@ -2141,7 +2141,7 @@ namespace ZALDETIA.HelperClasses
                         {
                             int iNewDays = newStartDate.Subtract(oParentTask.EndDate).Days - 1;
 
-                            Notification oNew = new Notification(oQuote.QuoteID, oQuote.QuoteNumber, oTask, oParentTask, oParentTask.Name, NotificationActions.DueDateChange, oParentTask.StartDate, oParentTask.StartDate.AddDays(iNewDays));
+                            Notification oNew = new Notification(oQuote.QuoteID, oQuote.QuoteNumber, oTask, oParentTask, oParentTask.Name, NotificationActions.ChangeDeadline, oParentTask.StartDate, oParentTask.StartDate.AddDays(iNewDays));
                             AdjustNotification(oQuote, oNew, alUnavailableDates);
                             if (oNew.TargetDate.Subtract(oNew.OldDate).Days != 0)
                             {
@@ -2307,7 +2307,7 @@ namespace ZALDETIA.HelperClasses
                         //create a notification for this task.  The new start date would be FS old
                         // end date plus (or like) any buffer days the task has.
                         Notification oNew = new Notification(oQuote.QuoteID, oQuote.QuoteNumber, oTask,
-                            oChildTask, oChildTask.Name, NotificationActions.DueDateChange, oChildTask.StartDate,
+                            oChildTask, oChildTask.Name, NotificationActions.ChangeDeadline, oChildTask.StartDate,
                             newStartDate);
                         AdjustNotification(oQuote, oNew, alUnavailableDates);
                         if (oNew.TargetDate.Subtract(oNew.OldDate).Days != 0)
@@ -2337,7 +2337,7 @@ namespace ZALDETIA.HelperClasses
                     if (newDeadlineDate.Subtract(oChildTask.StartDate).Days > 0)
                     {
                         oNew = new Notification(oQuote.QuoteID, oQuote.QuoteNumber, oTask,
-                            oChildTask, oChildTask.Name, NotificationActions.DueDateChange, oChildTask.StartDate,
+                            oChildTask, oChildTask.Name, NotificationActions.ChangeDeadline, oChildTask.StartDate,
                             newDeadlineDate);
                     }
                 }
@@ -2346,7 +2346,7 @@ namespace ZALDETIA.HelperClasses
                     if (newDeadlineDate.Subtract(oChildTask.StartDate).Days >= 0)
                     {
                         oNew = new Notification(oQuote.QuoteID, oQuote.QuoteNumber, oTask,
-                            oChildTask, oChildTask.Name, NotificationActions.DueDateChange, oChildTask.StartDate,
+                            oChildTask, oChildTask.Name, NotificationActions.ChangeDeadline, oChildTask.StartDate,
                             newDeadlineDate.AddDays(1));
                     }
                 }
@@ -2378,7 +2378,7 @@ namespace ZALDETIA.HelperClasses
                 if (oChildTask.ParentLinks.Count == 1)
                 {
                     alNotifications.Add(new Notification(oQuote.QuoteID, oQuote.QuoteNumber, oTask, oChildTask,
-                        oChildTask.Name, NotificationActions.Unreachable, oChildTask.DeadlineDate, oQuote.StartDate));
+                        oChildTask.Name, NotificationActions.TaskBecomesUnreachable, oChildTask.DeadlineDate, oQuote.StartDate));
                 }
                 else
                 {
@@ -2422,7 +2422,7 @@ namespace ZALDETIA.HelperClasses
                         if (newStartDate.Subtract(oChildTask.StartDate).Days != 0)
                         {
                             Notification oNew = new Notification(oQuote.QuoteID, oQuote.QuoteNumber, oTask,
-                                oChildTask, oChildTask.Name, NotificationActions.DueDateChange, oChildTask.StartDate,
+                                oChildTask, oChildTask.Name, NotificationActions.ChangeDeadline, oChildTask.StartDate,
                                 newStartDate);
                             AdjustNotification(oQuote, oNew, alUnavailableDates);
                             if (oNew.TargetDate.Subtract(oNew.OldDate).Days != 0)
@@ -2527,7 +2527,7 @@ namespace ZALDETIA.HelperClasses
             if (line.SpecialOrderUnit && !line.SpecialOrderProcessComplete)       // 1  Yes                                            Yes         yes
             {                                                                    
                 if (isFirstTimeSentToEngineering                                 // 1   first time sending this line item to Engineering
-                    || line.specialOrderStatus == SpecialOrderStatus.ApprovalNeeded)                      // 2   No                                            Yes         yes
+                    || line.specialOrderStatus == SpecialOrderStatus.Approval)                      // 2   No                                            Yes         yes
                 {
                     yield return line;
                 }

@@ -8,12 +8,9 @@ using System.Threading;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationPrefs;
-using ZALDETIA.ApplicationPrefs.TabPage;
 using ZALDETIA.CallOldParadigm;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.CommonConfigurator;
-using ZALDETIA.CommonLibrary.CommonConfigurator.API;
 using ZALDETIA.CommonLibrary.PKConformanceRules;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Quotation;
@@ -22,8 +19,9 @@ using ZALDETIA.HelperClasses.Resources;
 using ZALDETIA.IDataAccess;
 using WeltaRia;
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.ProgrammingPoints.Arguments;
 using ZALDETIA.UpdatePKBusinessLogic;
+using PKBrandDependencies = ZALDETIA.AutoloaderLib.PKBrandDependencies;
+using PKConversionErrorLevels = WeltaRia.PKConversionErrorLevels;
 using System.Collections;
 using System.Xml.Linq;
 using System.Xml.XPath;
@@ -224,17 +222,17 @@ namespace ZALDETIA.UpdatePK
 			//for exceptions, so we don't have to call security over and over
 			CallConfigurator.EnsureAppObjectConfiguratorLatestVersionsSet(moAppObject);
 
-			ConfiguratorStruct oWindowConfigurator = configurators.Find(cs => cs.ConfiguratorType == ConfiguratorTypes.Window);
+			ConfiguratorStruct oWindowConfigurator = configurators.Find(cs => cs.ConfiguratorType == (int)ConfiguratorTypes.Window);
 			PKBrandDependenciesList oPKDependenciesList = null;
 			if (moAppObject.LocalDataAccess != null)
 			{
 				// If no window configurator exists, PK version 0 is passed to the dependency
 				// lookup.
-				oPKDependenciesList = moAppObject.LocalDataAccess.GetPKDependencies(ConfiguratorTypes.Window, oWindowConfigurator?.PKVersion ?? 0, null as List<int>, false);
+				oPKDependenciesList = moAppObject.LocalDataAccess.GetPKDependencies((int)ConfiguratorTypes.Window, oWindowConfigurator?.PKVersion ?? 0, null as List<int>, false);
 			}
 			else
 			{
-				oPKDependenciesList = moAppObject.RemoteDataAccessSQL.GetPKDependencies(ConfiguratorTypes.Window, oWindowConfigurator?.PKVersion ?? 0, null as List<int>);
+				oPKDependenciesList = moAppObject.RemoteDataAccessSQL.GetPKDependencies((int)ConfiguratorTypes.Window, oWindowConfigurator?.PKVersion ?? 0, null as List<int>);
 			}
 
 			String ErrorMessage = String.Empty;
@@ -368,8 +366,8 @@ namespace ZALDETIA.UpdatePK
 								// forced through the UpdatePK-to-current path below.
 								if (mbCheckProgrammingPoint && mainParams.UseUpdatePKConfiguratorFunction && !alwaysAllowPKUpdate)
 								{
-									PerformUpdatePKSkipReason SkipReason = PerformUpdatePKSkipReason.Pass;
-									oResult.LineSkipped = !mrProgPoints.PerformPKUpdate(lim, ConfigurationStructToUse, false, moQuote, moAppObject, meLocation, mainParams.AlwaysAllowPKUpdate, ref SkipReason);
+									PerformUpdatePKSkipReason SkipReason = PerformUpdatePKSkipReason.None;
+									oResult.LineSkipped = !mrProgPoints.PerformPKUpdate(lim, ConfigurationStructToUse, false, moQuote, moAppObject, meLocation, mainParams.AlwaysAllowPKUpdate, out SkipReason);
 									oResult.LineSkippedReason = SkipReason;
 									if (oResult.LineSkipped)
 									{
@@ -381,7 +379,7 @@ namespace ZALDETIA.UpdatePK
 										{
 											alwaysAllowPKUpdate = true;
 											oResult.LineSkipped = false;
-											oResult.LineSkippedReason = PerformUpdatePKSkipReason.Pass;
+											oResult.LineSkippedReason = PerformUpdatePKSkipReason.None;
 										}
 									}
 								}
@@ -400,9 +398,9 @@ namespace ZALDETIA.UpdatePK
 									if (mbCheckProgrammingPoint)
 									{
 										//Always pass true as alwaysUpdateToLatest to ignore @LRD prog point.
-										PerformUpdatePKSkipReason performItem = PerformUpdatePKSkipReason.Pass;
+										PerformUpdatePKSkipReason performItem = PerformUpdatePKSkipReason.None;
 										oResult.LineSkipped = !mrProgPoints.PerformPKUpdate(lim, ConfigurationStructToUse,
-											true, moQuote, moAppObject, meLocation, mainParams.AlwaysAllowPKUpdate, ref performItem);
+											true, moQuote, moAppObject, meLocation, mainParams.AlwaysAllowPKUpdate, out performItem);
 										oResult.LineSkippedReason = performItem;
 									}
 									#endregion
@@ -426,7 +424,7 @@ namespace ZALDETIA.UpdatePK
 									// leaves the configurator loop, so the skipped-text and
 									// pricing-summary code after the update block is not reached.
 									if (mbCheckProgrammingPoint
-										&& ConfigurationStructToUse.ConfiguratorType == ConfiguratorTypes.Window
+										&& ConfigurationStructToUse.ConfiguratorType == (int)ConfiguratorTypes.Window
 										&& meReason == LineItemsOutOfDateReason.IsOutOfDate
 										&& !mainParams.AlwaysAllowPKUpdate
 										&& !ExistPKChangesForBrand(lim, mainParams.PKDependenciesList))
@@ -501,7 +499,7 @@ namespace ZALDETIA.UpdatePK
 										{
 											// Costing always reads the local database, whatever
 											// data access mode the caller supplied.
-											myCallOldParadigm.DataAccessMode = ConfiguratorDataAccessModes.IDataAccessLocalDB;
+											myCallOldParadigm.DataAccessMode = ConfiguratorDataAccessModes.Local;
 
 											var updateDate = DateTime.MinValue;
 
@@ -574,11 +572,11 @@ namespace ZALDETIA.UpdatePK
 											// current PK. Otherwise UseLatestPK is set and the
 											// line moves to the newest PK.
 											if (mainParams.EnableTranslator || alwaysAllowPKUpdate)
-												oResult.Success = myCallOldParadigm.UpdatePKToCurrent(ref lim, ref llErrorMessage, mbKeepCustomDealerPrice, mbKeepCustomCustomerPrice, true, false, -1, new TransformationPKInfoList(), oConformaceList, ref oConformaceList, mainParams.ForCopy);
+												oResult.Success = myCallOldParadigm.UpdatePKToCurrent(ref lim, ref llErrorMessage, mbKeepCustomDealerPrice, mbKeepCustomCustomerPrice, true, false, -1, new TransformationPKInfoList(), oConformaceList, out oConformaceList, mainParams.ForCopy);
 											else
 											{
 												myCallOldParadigm.UseLatestPK = true;
-												oResult.Success = myCallOldParadigm.UpdatePKToLatest(ref lim, ref llErrorMessage, mbKeepCustomDealerPrice, mbKeepCustomCustomerPrice, true, false, -1, new TransformationPKInfoList(), oConformaceList, ref oConformaceList, mainParams.ForCopy);
+												oResult.Success = myCallOldParadigm.UpdatePKToLatest(ref lim, ref llErrorMessage, mbKeepCustomDealerPrice, mbKeepCustomCustomerPrice, true, false, -1, new TransformationPKInfoList(), oConformaceList, out oConformaceList, mainParams.ForCopy);
 											}
 											if (!oResult.Success && mainParams.EnableTranslator)
 												oResult.ErrorMessage = Strings.TranslatingLineItemsFailed;
@@ -788,22 +786,22 @@ namespace ZALDETIA.UpdatePK
 
 			if ((reason & SkipUpdateLineReason.LineIsCanceled) != 0)
 			{
-				return PerformUpdatePKSkipReason.LineIsCanceled;
+				return PerformUpdatePKSkipReason.IsCanceled;
 			}
 
 			if ((reason & SkipUpdateLineReason.LineIsDealerVendor) != 0)
 			{
-				return PerformUpdatePKSkipReason.LineIsDealerVendor;
+				return PerformUpdatePKSkipReason.DealerVendorLine;
 			}
 
 			if ((reason & SkipUpdateLineReason.LineIsLocked) != 0)
 			{
-				return PerformUpdatePKSkipReason.LineIsLocked;
+				return PerformUpdatePKSkipReason.IsLocked;
 			}
 
 			if ((reason & SkipUpdateLineReason.LinePastLRD) != 0)
 			{
-				return PerformUpdatePKSkipReason.LinePastLRD;
+				return PerformUpdatePKSkipReason.PastLRD;
 			}
 
 			// SkipUpdateLineReason.None is tested with a mask as well as by equality. Any flag
@@ -811,11 +809,11 @@ namespace ZALDETIA.UpdatePK
 			// the NotImplementedException below, so every new flag needs a branch here.
 			if ((reason & SkipUpdateLineReason.None) != 0)
 			{
-				return PerformUpdatePKSkipReason.Pass;
+				return PerformUpdatePKSkipReason.None;
 			}
 			else if (reason == SkipUpdateLineReason.None)
 			{
-				return PerformUpdatePKSkipReason.Pass;
+				return PerformUpdatePKSkipReason.None;
 			}
 			throw new NotImplementedException($"Reason type {reason} was not handled; all reason types must be converted here");
 		}
@@ -864,7 +862,7 @@ namespace ZALDETIA.UpdatePK
 			{
 				// Value-add and branch lines use the first track or screen configurator found in
 				// the list.
-				var callConfigValueAddAndBranch = new CallConfigurator(mainParams.Configurators.Find(cs => cs.ConfiguratorType == ConfiguratorTypes.Track || cs.ConfiguratorType == ConfiguratorTypes.Screen),
+				var callConfigValueAddAndBranch = new CallConfigurator(mainParams.Configurators.Find(cs => cs.ConfiguratorType == (int)ConfiguratorTypes.Track || cs.ConfiguratorType == (int)ConfiguratorTypes.Screen),
 					moAppObject, mrProgPoints, mainParams.Quote, mainParams.ConfiguratorStructHash);
 				removeList.AddRange(callConfigValueAddAndBranch.ValidateValueAddAndBranchLines(ref lim, mainParams.Quote.ClientID));
 			}
@@ -963,7 +961,7 @@ namespace ZALDETIA.UpdatePK
 
 			// Reads LineItems[0] without a check, so a successfully configured line must have at
 			// least one line item.
-			if (lim.LineItems[0].ConfiguratorType == ConfiguratorTypes.Window && mainParams.CalculateLineDifferences)
+			if (((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Window && mainParams.CalculateLineDifferences)
 			{
 				result.UpdateResults.AttributeChanges = UpdatePKBusinessLogic.UpdatePKBusinessLogic.GetAttributeChanges(oldLIM, lim, !mainParams.UseUpdatePKConfiguratorFunction);
 			}
@@ -1201,7 +1199,7 @@ namespace ZALDETIA.UpdatePK
 
 			for (var i = 0; i < lim.LineItems.Count; i++)
 			{
-				var line = lim.LineItems[i];
+				var line = (clsLineItem)lim.LineItems[i];
 				line.DealerExtendedPrice = line.Quantity * line.DealerPrice;
 				line.CustomerExtendedPrice = line.Quantity * line.CustomerPrice;
 				line.ManufacturerExtendedPrice = line.Quantity * line.ManufacturerPrice;
@@ -1346,7 +1344,7 @@ namespace ZALDETIA.UpdatePK
 			configuratorHash.Add(configuratorId, version);
 
 			CallConfigurator retVal = new CallConfigurator(version, moAppObject, mrProgPoints, moQuote, configuratorHash);
-			retVal.DataAccessMode = ConfiguratorDataAccessModes.IDataAccessLocalDB;
+			retVal.DataAccessMode = ConfiguratorDataAccessModes.Local;
 			return retVal;
 		}
 
@@ -1370,7 +1368,7 @@ namespace ZALDETIA.UpdatePK
 
 			// Any fatal error on any line flags the whole run, and nothing here clears the flag
 			// again.
-			if (retVal.Any(error => error.ErrorLevel == PKConversionErrorLevels.Fatal))
+			if (retVal.Any(error => error.ErrorLevel == PKConversionErrorLevels.FatalError))
 			{
 				HasFatalErrors = true;
 			}
@@ -1397,7 +1395,7 @@ namespace ZALDETIA.UpdatePK
 						// Any limitation above Info level on a line item that is not a special
 						// order unit sets the hard-stop flag for the whole run. The flag is never
 						// reset here.
-						if (!li.SpecialOrderUnit && limitation.LimitationLevel != LimitationLevels.Info)
+						if (!li.SpecialOrderUnit && limitation.LimitationLevel != LimitationLevels.Information)
 						{
 							HasHardStopLimitations = true;
 						}

@@ -306,7 +306,7 @@ namespace ZALDETIA.UpdatePK
                             }
                             else if (Math.Round(oldAppliedCustomerPromotion.Savings, 2) != Math.Round(newAppliedCustomerPromotion.Savings, 2))
                             {
-                                pricingChanges.Add(new UpdatePKPromotionsChange(oldAppliedCustomerPromotion.Description, UpdatePKPromotionsChange.ActionTypes.Changed, newAppliedCustomerPromotion.Savings));
+                                pricingChanges.Add(new UpdatePKPromotionsChange(oldAppliedCustomerPromotion.Description, UpdatePKPromotionsChange.ActionTypes.ValueChanged, newAppliedCustomerPromotion.Savings));
                             }
                         }
                         foreach (AppliedCustomerPromotion newAppliedCustomerPromotion in newLIItem.AppliedCustomerPromotions)

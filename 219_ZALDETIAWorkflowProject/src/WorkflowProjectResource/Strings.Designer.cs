@@ -1,4 +1,4 @@
-namespace WorkflowProjectResource {
+namespace ZALDETIA.WorkflowProject.WorkflowProjectResource {
     /// <summary>
     ///   A strongly-typed resource class, for looking up localized strings, etc.
     /// </summary>

@@ -4,7 +4,8 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
-using WeltaRia; 
+using WeltaRia;
+using Window = System.Windows.Window; 
 
 namespace ZALDETIA.GlobalChanges
 {
@@ -311,8 +312,7 @@ namespace ZALDETIA.GlobalChanges
             Dictionary<Guid, ParadigmPlus.GlobalChangesResultInfoList> bigGCResults = new Dictionary<Guid, ParadigmPlus.GlobalChangesResultInfoList>();
             if (ForAssessment)
             {
-                // These are declared outside the loop and passed by ref, so whatever one line's
-                // call leaves in them is what the next line's call starts from.
+                // These are declared outside the loop; each line's call sets them (out).
                 bool bProductChange = false, bOutputFlag = false, bKeepDealerPricing = false, bKeepCustomerPricing = false;
                 string sOutputNotes = null;
                 List<string> outputMessages = null;
@@ -341,8 +341,8 @@ namespace ZALDETIA.GlobalChanges
                                                                                                                                          null, null, CCObjectForApplyingGC);
                     
                     HelperClasses.GlobalChangesHelper.DetermineGlobalChangesToSpecificLineOutput(ref oGCInfoDetails, m_oAppObject, sDealerPriceSummaryNotes, false, bSuccess, bQuoteRepriced,
-                                                                                                 false, bLineChanged, true, LIM, m_oProgrammingPoints, sTempAllErrs, ref bProductChange, ref bOutputFlag,
-                                                                                                 ref sOutputNotes, ref outputMessages, ref bKeepDealerPricing, ref bKeepCustomerPricing,
+                                                                                                 false, bLineChanged, true, LIM, m_oProgrammingPoints, sTempAllErrs, out bProductChange, out bOutputFlag,
+                                                                                                 out sOutputNotes, out outputMessages, out bKeepDealerPricing, out bKeepCustomerPricing,
                                                                                                  (System.ComponentModel.BackgroundWorker)null, (System.ComponentModel.DoWorkEventArgs)null);
                     RemoveNonDisplayResults(oGCInfoDetails); // When applying GC for specific individual lines, some change codes are still reported on lines they don't apply to
                     HelperClasses.GlobalChangesHelper.AfterApplyGlobalChangesToSpecificLine(m_oQuote, LIM, bProductChange, m_oAppObject, false, bLineChanged, this.m_oProgrammingPoints,

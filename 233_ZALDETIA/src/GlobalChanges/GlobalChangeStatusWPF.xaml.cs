@@ -731,7 +731,7 @@ namespace ZALDETIA.GlobalChanges
                 }
             }
 
-            // This sets, by ref, whether the row should be refreshed, whether to reprice, the
+            // This sets (out) whether the row should be refreshed, whether to reprice, the
             // limitations text, the status, and the soft and hard warning flags.
             GlobalChangesHelper.DetermineGlobalChangesToSpecificLineOutput(
                 ref oResults,
@@ -746,12 +746,12 @@ namespace ZALDETIA.GlobalChanges
                 oLIM,
                 this.ProgrammingPoints,
                 sSpecialLimitationCode,
-                ref goFromBackgroundThread,
-                ref reprice,
-                ref limitations,
-                ref stats,
-                ref hasSoftLimitation,
-                ref hasHardLimitation,
+                out goFromBackgroundThread,
+                out reprice,
+                out limitations,
+                out stats,
+                out hasSoftLimitation,
+                out hasHardLimitation,
                 this.backgroundWorker1,
                 e);
 

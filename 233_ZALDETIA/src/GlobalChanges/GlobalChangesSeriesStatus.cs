@@ -639,8 +639,8 @@ namespace ZALDETIA.GlobalChanges
                         {
                             returnVal = this.CallConfigurator.ApplyGlobalChangesSeries(ref lim, change, this.ConfiguratorStruct.GlobalChangesSeries, 
                                                                 ref errorMessage, this.KeepCustomDealerPricing, this.KeepCustomCustomerPricing, 
-                                                                ref resultXml, this.AppObject.AppConfig.SeriesChangeUsePreferences, specificWSID, applyLineLevel, 
-                                                                ref pkUpdateMessages, this.AppObject.AppConfig.GlobalSeriesChangeShowAdditionalInfo);
+                                                                out resultXml, this.AppObject.AppConfig.SeriesChangeUsePreferences, specificWSID, applyLineLevel, 
+                                                                out pkUpdateMessages, this.AppObject.AppConfig.GlobalSeriesChangeShowAdditionalInfo);
                         }
                         else
                         {

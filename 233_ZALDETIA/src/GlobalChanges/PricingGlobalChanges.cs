@@ -938,7 +938,7 @@ namespace ZALDETIA.GlobalChanges
 
             string errorMessage = string.Empty;
             if (!PricingShared.ValidateMargin(quote.ClientID, quote.TwoStepCompanyID, dataAccess, lineItems, true, quoteMarkupType,
-                    pricingChanges.MarkupPercentage.GetValueOrDefault(0f), pricingChanges.MarkupAmt.GetValueOrDefault(0f), ref errorMessage, markupTypeFromDealerPoint))
+                    pricingChanges.MarkupPercentage.GetValueOrDefault(0f), pricingChanges.MarkupAmt.GetValueOrDefault(0f), out errorMessage, markupTypeFromDealerPoint))
             {
                 MessageBox.Show(errorMessage, PrefsGlobalChangesResources.Strings.PricingGlobalChanges, MessageBoxButtons.OK);
                 return false;
@@ -963,7 +963,7 @@ namespace ZALDETIA.GlobalChanges
 
             if (pricingChanges.DealerMarkupAmt.HasValue)
             {
-                if (!PricingShared.CheckMarginAmtRange(quote.ClientID, quote.TwoStepCompanyID, pricingChanges.DealerMarkupAmt.Value, ref minAmount, ref maxAmount, dataAccess, lineItems, false, isMarkup))
+                if (!PricingShared.CheckMarginAmtRange(quote.ClientID, quote.TwoStepCompanyID, pricingChanges.DealerMarkupAmt.Value, out minAmount, out maxAmount, dataAccess, lineItems, false, isMarkup))
                 {
                     string rangeText = isMarkup
                         ? PrefsGlobalChangesResources.Strings.MarkupAmountMustBeBetween
@@ -976,7 +976,7 @@ namespace ZALDETIA.GlobalChanges
 
             if (pricingChanges.DealerMarkupPercentage.HasValue)
             {
-                if (!PricingShared.CheckMarginPctRange(quote.ClientID, quote.TwoStepCompanyID, pricingChanges.DealerMarkupPercentage.Value, ref minPercentage, ref maxPercentage, dataAccess, lineItems, false, isMarkup))
+                if (!PricingShared.CheckMarginPctRange(quote.ClientID, quote.TwoStepCompanyID, pricingChanges.DealerMarkupPercentage.Value, out minPercentage, out maxPercentage, dataAccess, lineItems, false, isMarkup))
                 {
                     string rangeText = isMarkup
                         ? PrefsGlobalChangesResources.Strings.MarkupPercentageMustBeBetween

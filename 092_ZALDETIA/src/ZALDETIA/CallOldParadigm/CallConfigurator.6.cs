@@ -462,6 +462,18 @@ namespace ZALDETIA.CallOldParadigm
             return brands;
         }
 
+        /// <summary>The same update with no overridden minor line number (-1).</summary>
+        public bool UpdatePKToLatest(ref clsLineItemMaster oIM, ref string ChangesXML, bool KeepPrices, bool KeepCustomerPrices, bool IgnoreChangedPKData, bool bIgnoreOtherConfigTypes)
+        {
+            return this.UpdatePKToLatest(ref oIM, ref ChangesXML, KeepPrices, KeepCustomerPrices, IgnoreChangedPKData, bIgnoreOtherConfigTypes, -1);
+        }
+
+        /// <summary>The same update, other configurator types not ignored.</summary>
+        public bool UpdatePKToLatest(ref clsLineItemMaster oIM, ref string ChangesXML, bool KeepPrices, bool KeepCustomerPrices, bool IgnoreChangedPKData)
+        {
+            return this.UpdatePKToLatest(ref oIM, ref ChangesXML, KeepPrices, KeepCustomerPrices, IgnoreChangedPKData, false, -1);
+        }
+
         public bool UpdatePKToLatest(
             ref clsLineItemMaster oIM,
             ref string ChangesXML,

@@ -270,7 +270,9 @@ namespace ZALDETIA.AdvancedSearch
             UserID,
             VendorName,
             VendorQuoteNumber,
-            YearBuilt
+            YearBuilt,
+            // Named by 078 (CenterpointQuoteControls).
+            Client = 124
         }
 
         /// <summary>

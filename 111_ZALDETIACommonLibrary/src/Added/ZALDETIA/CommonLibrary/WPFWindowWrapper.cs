@@ -13,6 +13,12 @@ namespace ZALDETIA.CommonLibrary
         public string HelpFileName { get; set; }
         public string HelpFileTopic { get; set; }
 
+        /// <summary>The window's handle as a Windows Forms owner (for the dialogs the window opens).</summary>
+        public WinFormsWindowHandleWrapper GetWindowHandle()
+        {
+            return new WinFormsWindowHandleWrapper(new System.Windows.Interop.WindowInteropHelper(this).Handle);
+        }
+
         /// <summary>
         /// Gives this window the icon (078's windows call it so).
         /// </summary>

@@ -1,0 +1,40 @@
+// BaseDataAccess: missing from the first commit; written from its callers (the scheduler, purchasing and inventory
+// screens of 009, 104, 122, 135, 199 and others). The scheduler's data access: set up once with the scheduler's
+// configuration and the signed-in user (009's InitializeCalnoVioBusinessObjects), it opens the connections the
+// configuration names and answers the user's scheduler rights. The queries each screen runs are added with their callers.
+using System.Data.SqlClient;
+using ZALDETIA.User;
+
+namespace ZALDETIA.SchedulerNET
+{
+    public class BaseDataAccess
+    {
+        public BaseDataAccess()
+        {
+        }
+
+        public void Initialize(SchedulerConfiguration schedulerConfiguration, clsUser user)
+        {
+            SchedulerConfiguration = schedulerConfiguration;
+            User = user;
+        }
+
+        public SchedulerConfiguration SchedulerConfiguration { get; private set; }
+
+        public clsUser User { get; private set; }
+
+        /// <summary>Whether the user holds the scheduler right of that name (a user's security setting).</summary>
+        public static bool GetUserSecurity(clsUser user, string securityName)
+        {
+            return user != null && user.ValidateSecurity(securityName);
+        }
+
+        /// <summary>An open connection to the FENMERO database of the configuration; the caller closes it.</summary>
+        public SqlConnection GetFENMEROConn()
+        {
+            SqlConnection connection = new SqlConnection(SchedulerConfiguration.FENMEROConnectionString);
+            connection.Open();
+            return connection;
+        }
+    }
+}

@@ -1,0 +1,33 @@
+using System;
+using System.IO;
+using Xunit;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.CommonLibrary;
+using ZALDETIA.CommonLibrary.Quotation;
+using ZALDETIA.HelperClasses;
+
+namespace Suite.Tests
+{
+    public class PricingHelperTests
+    {
+        [Fact]
+        public void ANewTaxCodeOnAManufacturerSystemGoesToTheQuoteAndItsLinesAsDealerTax()
+        {
+            var quote = new clsQuotation();
+            var lim = new clsLineItemMaster(0);
+            var line = new clsLineItem();
+            lim.LineItems.Add(line);
+            quote.LineItemMasters.Add(lim);
+
+            string folder = Path.Combine(Path.GetTempPath(), "ph" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            bool updated = PricingHelper.UpdateTaxesFromTaxCode(quote, new ClientTaxCode { ID = 5 }, 7, 2, new clsApplicationConfiguration(folder, true), false);
+            Directory.Delete(folder, true);
+
+            Assert.True(updated);
+            Assert.Equal(5, quote.ClientTaxCodeID);
+            Assert.Equal(7, quote.Tax3);
+            Assert.Equal(5, line.Tax3ClientsTaxCodeID);
+        }
+    }
+}
