@@ -122,7 +122,7 @@ namespace WeltaRia.WebCommon
 		NEW_MESSAGES = Success,
 		eSuccess = Success, eFailure = Failure, eProcessingFailure = 46, eVoiceAuthorizationError = 47, eTransactionNotFoundProcessRefund = 48,
         QuoteNewerLineItemMastersMissing = 49, MissingLineItemMasterInfo = 50, BusinessLogicFailed = 51, SaveMergeRequiredReturnShortMessage = 52,
-        rdarcOK = Success,
+        rdarcOK = Success, RDALastWriteForQuoteReturned = Success,
         rdarcFail = Failure,
         rdarcCancel = Canceled,
         rdarcQuoteNewerLineItemMastersMissing = QuoteNewerLineItemMastersMissing,

@@ -464,7 +464,9 @@ namespace DorroTo.PropControl
         Integer = 18,
         List = 19,
         PickList = 20,
-        TextSelect = 21
+        TextSelect = 21,
+        PredefinedList = 22,
+        Item = 23
     }
     public enum PropDataType
     {

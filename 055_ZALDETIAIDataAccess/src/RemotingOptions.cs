@@ -123,7 +123,11 @@ namespace ZALDETIA.IDataAccess
         NotSpecified = NoReasonGiven,
         LockedInDatabaseAndForProcessing = 18,
         Locked = 19,
-        UploadInProgress = 20
+        UploadInProgress = 20,
+        PermissionDenied = 21,
+        // Named by 009 (the quote lock checks of FormLISelect and FormSpecialOrderList).
+        LockedByThisUser = LockedByCurrentUser, LOCKED_BY_SAME_USER = LockedByCurrentUser, LOCKED_BY_OTHER_USER = LockedByAnotherUser,
+        StagedForProcess = LockedForProcessing, LOCKED_IN_PROCESS = LockedForProcessing, LOCKED_BY_3PP = 22, LOCKED_UPDATE_PENDING = 23
     } // End of enum LockReason
 
     /// <summary>

@@ -10,6 +10,7 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.TrackingShared.Properties;
+using ZALDETIA.BOMGenerator.Logic;
 using TrackingSharedResources;
 
 namespace ZALDETIA.TrackingShared
@@ -864,7 +865,7 @@ namespace ZALDETIA.TrackingShared
 
                 // Show a process started notification to the user
                 var formShowBriefly = new Form() { Size = new Size(0, 0) };
-                Task.Delay(TimeSpan.FromSeconds(4))
+                System.Threading.Tasks.Task.Delay(TimeSpan.FromSeconds(4))
                     .ContinueWith((t) => formShowBriefly.Close(), TaskScheduler.FromCurrentSynchronizationContext());
 
                 MessageBox.Show(formShowBriefly, "Process launched to open attachment file. It may take a moment to open.", "Attachment opened");

@@ -141,6 +141,8 @@ namespace ZALDETIA.CommonLibrary
         InvalidAssemblyStartDates = 9,
         ShippingCalendarGrid = 10,
         LeadTimeBranchMfgDaysRegion = 11,
+        // Named by 123 (BaseQuoteHeader).
+        OrderIndependent = 12
     }
 
     /// <summary>
@@ -231,7 +233,8 @@ namespace ZALDETIA.CommonLibrary
         Windows = 28,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         ProceedIfNotOrdered = 29, ServiceSubmission,
-        HOLD_AND_SERVICE_ONLY = 31
+        HOLD_AND_SERVICE_ONLY = 31,
+        Immediate = 32
     }
 
     public enum TransactionStatuses
@@ -346,7 +349,11 @@ namespace ZALDETIA.CommonLibrary
         Client = 15,
         // Named by 078 (CenterpointQuoteControls).
         QuoteTool = 16,
-        SERVICE_DEALER = 17
+        SERVICE_DEALER = 17,
+        // Named by 123 (BaseQuoteHeader).
+        AlwaysThreeStep_QuoteHeader = 18,
+        // Named by 009 (WeltaRia.ClientApplication).
+        REMOTE_ON_SITE = 19
     }
 
     public enum UserInfoTabEnum
@@ -405,7 +412,9 @@ namespace ZALDETIA.CommonLibrary
         ApplyLineDefaults = 4,
         PrimarySession = 8,
         SecondarySession = 16,
-        SubsessionMulling = 32
+        SubsessionMulling = 32,
+        GlobalChangesWorkflow = GlobalChange,
+        ConfiguratorUIChangeWorkflow = 64
     }
 
     public enum WPFTextAlignment

@@ -7,6 +7,8 @@ namespace ZALDETIA.CommonLibrary
         ClientErrors = 1,
         Validation = 2,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        HardStop = 3, LeadTimeSkipLines, Warning
+        HardStop = 3, LeadTimeSkipLines, Warning,
+        // Named by 123 (BaseQuoteHeader).
+        Required = 6, StopProcess, CUSTOM_ERROR
     }
 }

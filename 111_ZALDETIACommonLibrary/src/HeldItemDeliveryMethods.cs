@@ -6,6 +6,8 @@ namespace ZALDETIA.CommonLibrary
         None = 0,
         HandDeliver = 1,
         QuotePrint = 2,
-        Sketch = 3
+        Sketch = 3,
+        // Named by 123 (BaseQuoteHeader).
+        NotSet = None, Ship = 4
     }
 }

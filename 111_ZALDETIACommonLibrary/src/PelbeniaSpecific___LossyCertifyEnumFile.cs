@@ -289,7 +289,10 @@ namespace ZALDETIA.CommonLibrary
 	    DriverOperations = 10,
 	    Install = 11,
 	    Installation_Charge = 12,
-	    TouchTimes = 13
+	    TouchTimes = 13,
+	    UpdatePk = 14,
+		// Named by 009 (WeltaRia.ClientApplication).
+		ServiceOrder = 15
 	}
 
 	public enum LimitedActionsStatusLevel
@@ -411,7 +414,12 @@ namespace ZALDETIA.CommonLibrary
 		Return,
 		ReceivedForReturn,
 	    // Members the business logic names (appended).
-	    ieLockedAfterReceive = 3
+	    ieLockedAfterReceive = 3,
+	    // Named by 109 (TrackingShared's sales order display).
+	    UNLOCKED = NotLocked,
+	    LOCKED = 4,
+		// Named by 009 (WeltaRia.ClientApplication).
+		LockedFromFlatFee = 5
 	}
 
 	public enum LineItemMasterHashCodeTypes
@@ -541,7 +549,9 @@ namespace ZALDETIA.CommonLibrary
 		LocalLogin = LoginPass, NotLoggedIn = None, FailureSilentMode = FailNoLogin, BackgroundAutoLoadRemote = Cancel,
 		BackgroundAutoLoadLocal = Retry, MultipleSessionsNotAllowed = AlreadyLoggedIn, VersionIsIncompatible = IncompatibleVersion,
 		SDFCorrupted = LocalDatabaseCorrupt, NotAuthenticated = FailInvalidLogin,
-		concurentSessionNoBackgroundSync = FailDisjoint + 1
+		concurentSessionNoBackgroundSync = FailDisjoint + 1,
+		// Named by 009 (WeltaRia.ClientApplication).
+		LoggedIn = LoginPass
 	}
 
 	public enum MOTDSupportedApplications
@@ -1454,7 +1464,9 @@ namespace ZALDETIA.CommonLibrary
 		Normal,
 		Global,
 		Custom,
-		Territory
+		Territory,
+		// Named by 233 (PreferencesDisplay).
+		ParentQuote, ChildQuote, Product
 	}
 
 	public enum PriceModOverrideType
@@ -1694,7 +1706,9 @@ namespace ZALDETIA.CommonLibrary
 		History,
 		Discounts,
 		Billing,
-		OnSoldToBillingTab
+		OnSoldToBillingTab,
+		// Named by 123 (BaseQuoteHeader).
+		MainQuoteHeader = 10
 	}
 
 	public enum QuoteDiscountItemLevelTotalTypes
@@ -1722,7 +1736,9 @@ namespace ZALDETIA.CommonLibrary
 	{
 		Other,
 		ClientTaxCode,
-		Instructions = 2
+		Instructions = 2,
+		// Named by 123 (BaseQuoteHeader).
+		Generic = 3, QuoteHeader, Tax
 	}
 
 	public enum QuoteNoteControlLocation
@@ -2010,7 +2026,9 @@ namespace ZALDETIA.CommonLibrary
 		SalesPerson,
 		ShippingZone,
 		QuoteHeaderExpandableField,
-		BusinessSegment
+		BusinessSegment,
+		// Named by 123 (BaseQuoteHeader).
+		SalesRep = 4, QHE
 	}
 
 	public enum ReturnedUnitSaveAction

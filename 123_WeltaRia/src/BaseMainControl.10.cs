@@ -107,7 +107,7 @@ namespace WeltaRia
 
                 if (this.appObject.AppConfig.ShipDateRestrictionOnExclusionDates)
                 {
-                    foreach (ExcludedDates oExcludedDate in this.appObject.DataAccess.GetAllExcludedDates())
+                    foreach (ZALDETIA.CommonLibrary.ExcludedDates oExcludedDate in this.appObject.DataAccess.GetAllExcludedDates())
                     {
                         dtShipDate.ExcludedDays.Add(oExcludedDate.ExcludedDay);
                         m_lMasterExclusionDates.Add(oExcludedDate.ExcludedDay);
@@ -910,7 +910,7 @@ namespace WeltaRia
             try
             {
                 Cursor.Current = Cursors.WaitCursor;
-                List<ClientTaxCode> addresses = appObject.DataAccess.GetClientTaxCodes();
+                ClientTaxCodeList addresses = appObject.DataAccess.GetClientTaxCodes();
                 dialog = new FormSelectList(addresses);
                 dialog.FormIcon = appConfig.ApplicationIconActual;
                 dialog.Text = lblTaxCode.Text.Replace(":", "");

@@ -508,7 +508,7 @@ namespace WeltaRia
 		{
 			if (!bLoading)
 			{
-				appObject.InsertPerformanceRecordOperationTotals(OperationType.EffectiveDateOverrideSwitch, true, CommonLibrary.ConfiguratorTypes.Orders, 1);
+				appObject.InsertPerformanceRecordOperationTotals(OperationType.EffectiveDateOverrideSwitch, true, CommonLibrary.ConfiguratorTypes.Orders, 1, false);
 				DateTime? oldValue = oQuote.EffectiveDate;
 				DateTime? value;
 				if (m_oProgrammingPoints != null)

@@ -42,7 +42,7 @@ namespace WeltaRia
             keepQuoteDiscounts = false;
             if (this.quoteHeaderCustomInterface != null)
             {
-                this.quoteHeaderCustomInterface.CustomerSet(customer, settingDefaultCustomer, ref keepQuoteDiscounts);
+                this.quoteHeaderCustomInterface.CustomerSet(customer, settingDefaultCustomer, out keepQuoteDiscounts);
             }
         }
 
@@ -196,8 +196,8 @@ namespace WeltaRia
                     if (!m_IsLoadedAlready)
                     {
                         InitQuoteDataControl();
-                        QuoteDataCustomInterface.QuoteSetDirty += new OnQuoteSetDirtyHandler(SetQuoteDirty);
-                        QuoteDataCustomInterface.ChangeClient += new OnChangeClientHandler(ChangeQuoteDataClient);
+                        QuoteDataCustomInterface.QuoteSetDirty += new ZALDETIA.QuoteDataControl.OnQuoteSetDirtyHandler(SetQuoteDirty);
+                        QuoteDataCustomInterface.ChangeClient += new ZALDETIA.QuoteDataControl.OnChangeClientHandler(ChangeQuoteDataClient);
                         QuoteDataCustomInterface.ProjectChanged += new ProjectData.OnChangeProjectHandler(ChangeProject);
                         QuoteDataCustomInterface.ProjectSearch += new OnProjectSearchHandler(DoProjectSearch);
                         QuoteDataCustomInterface.AppObject = appObject;

@@ -17,6 +17,7 @@ using ZALDETIA.IDataAccess;
 using ZALDETIA.IASIQuoteHeader;
 using ZALDETIA.User;
 using ApplicationConfiguration = ZALDETIA.ApplicationConfiguration;
+using Strings = BaseQuoteHeaderResources.Strings;
 
 namespace WeltaRia
 {
@@ -330,9 +331,9 @@ namespace WeltaRia
                 // selected, or the custom text does not parse.
                 float disc = -1;
 
-                BaseQuoteHeaderFieldWriteable field;
+                BaseQuoteHeaderFieldWriteable @field;
 
-                if (ConfigValues.TryGetValue(REQUIRED_DATA_FIELD_DISCOUNT, out field))
+                if (ConfigValues.TryGetValue(REQUIRED_DATA_FIELD_DISCOUNT, out @field))
                 {
                     if (comboDiscount.SelectedItem != null)
                     {
@@ -357,7 +358,7 @@ namespace WeltaRia
                     {
                         // In multiplier mode the remaining percentage is returned, so a 15
                         // discount becomes 85. The -1 sentinel is never converted.
-                        if (((BaseQuoteHeaderField)field).Multiplier)
+                        if (((BaseQuoteHeaderField)@field).Multiplier)
                         {
                             disc = 100 - disc;
                         }

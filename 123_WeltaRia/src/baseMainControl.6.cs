@@ -1,5 +1,6 @@
 using System;
 using System.Windows.Forms;
+using IASIQuoteHeader = ZALDETIA.IASIQuoteHeader;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.ApplicationConfiguration;

@@ -22,7 +22,7 @@ namespace WeltaRia
             // Rows are stacked from the top by their sort order; each shown row adds its control
             // height plus an 8px gap to cPanelY, and hidden rows add nothing.
             int cPanelY = 8; // reset countY. 8 is the topMost value
-            Point pt;
+            System.Drawing.Point pt;
 
             // Iterates in the order of GetSortedData, so layout order follows the configured field
             // comparison, not the switch order.
@@ -194,7 +194,7 @@ namespace WeltaRia
                     if (oConfigField.Visible == true && oConfigField.ShowControlToUser == true)  // control is visible and to be shown
                     {
                         // Move the label
-                        pt = new Point();
+                        pt = new System.Drawing.Point();
                         // Labels sit 2px lower than their control so their text lines up with the
                         // control's text.
                         pt.Y = cPanelY + 2;
@@ -202,7 +202,7 @@ namespace WeltaRia
                         lCheck.Location = pt;
 
                         // Move the component
-                        pt = new Point();
+                        pt = new System.Drawing.Point();
                         pt.Y = cPanelY;
                         pt.X = cControlStartX;
                         tCheck.Location = pt;
@@ -234,7 +234,7 @@ namespace WeltaRia
                     {
                         if (m_bCommissionVisable)
                         {
-                            butCommission.Location = new Point(butCommission.Location.X, tCheck.Location.Y - 1);
+                            butCommission.Location = new System.Drawing.Point(butCommission.Location.X, tCheck.Location.Y - 1);
                             // Runs on every layout pass, so the sales person combo is narrowed by
                             // the button width plus 8px each time ReOrderControls is called; the
                             // width reset for each visible row happens earlier in the loop, so the
@@ -268,14 +268,14 @@ namespace WeltaRia
 
                             this.btnTaxCode.Visible = true;
                             // Move the tax code history button
-                            pt = new Point();
+                            pt = new System.Drawing.Point();
                             pt.Y = this.txtTaxCode.Location.Y - 1;
                             pt.X = panelMain.Width - this.btnTaxCode.Width - 8;
                             this.btnTaxCode.Location = pt;
                             btnTaxCode.Height = txtTaxCode.Height + 1;
 
                             // Move the label
-                            pt = new Point();
+                            pt = new System.Drawing.Point();
                             pt.Y = cPanelY + 2;
                             pt.X = 8;
                             lCheck.Location = pt;
@@ -285,7 +285,7 @@ namespace WeltaRia
                             this.lblTaxCodePercentage.Text = oConfigField.Name + " %";
 
                             // Move the component
-                            pt = new Point();
+                            pt = new System.Drawing.Point();
                             pt.Y = cPanelY;
                             pt.X = cControlStartX;
                             if (m_bUseHeldItemsXAdjustment)
@@ -325,7 +325,7 @@ namespace WeltaRia
                             if (bVisible == true)  // control is visible and to be shown
                             {
                                 // Move the deposit button
-                                pt = new Point();
+                                pt = new System.Drawing.Point();
                                 // cPanelY has already moved past the deposit row, so stepping back
                                 // by the text box height plus the 8px gap puts the button on the
                                 // same row as txtDepositReceived.
@@ -357,7 +357,7 @@ namespace WeltaRia
                             {
                                 this.btnShipDateExclusionMessages.Visible = true;
                                 // Move the ship date exclusion message button
-                                pt = new Point();
+                                pt = new System.Drawing.Point();
                                 // cPanelY has already moved past the ship date row; subtracting
                                 // its height and the 8px gap aligns the button with dtShipDate.
                                 pt.Y = cPanelY - this.dtShipDate.Height - 8;
@@ -396,13 +396,13 @@ namespace WeltaRia
                             this.lblDiscountCustom.Visible = true;
 
                             // Move the label
-                            pt = new Point();
+                            pt = new System.Drawing.Point();
                             pt.Y = cPanelY + 2;
                             pt.X = 8;
                             lCheck.Location = pt;
 
                             // Move the component
-                            pt = new Point();
+                            pt = new System.Drawing.Point();
                             pt.Y = cPanelY;
                             pt.X = cControlStartX;
                             if (m_bUseHeldItemsXAdjustment)
@@ -473,7 +473,7 @@ namespace WeltaRia
                 }
             }
 
-            pt = new Point();
+            pt = new System.Drawing.Point();
             pt.Y = cPanelY;
             pt.X = 0;
             // The main panel ends at the last row; the sold-to panel, when quote data is shown

@@ -26,7 +26,7 @@ namespace WeltaRia
         /// </summary>
         private void LoadShippingDatesIntoCalender()
         {
-            ExcludedDates oExcludedDates = new ExcludedDates();
+            DorroTo.ZALDETIACalendarControl.ExcludedDates oExcludedDates = new DorroTo.ZALDETIACalendarControl.ExcludedDates();
             System.Collections.ArrayList excludedDaysTmp = new System.Collections.ArrayList();
             // When the shipping calendar is used, no weekdays are excluded here. Only the specific
             // dates in mExcludedDayList restrict the picker.

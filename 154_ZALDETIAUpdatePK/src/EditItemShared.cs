@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
+using System.Linq;
 using System.Windows.Forms;
 
 using ZALDETIA.ApplicationConfiguration.CustomProcess;
@@ -19,6 +20,7 @@ using WeltaRia.SpecialOrder;
 using ZALDETIA.QuoteManagement;
 using ZALDETIA.UpdatePK.resources;
 using ZALDETIA.WorkflowProject;
+using PerformanceData = ZALDETIA.CommonLibrary.PerformanceData;
 
 namespace ZALDETIA.UpdatePK
 {
@@ -299,7 +301,7 @@ namespace ZALDETIA.UpdatePK
 
                     Dictionary<Guid, bool> PONumberToRRAllowed = new Dictionary<Guid, bool>();
                     // Walk all the sub-lineitems
-                    Stack<clsLineItem> lineItems = new Stack<clsLineItem>(lim.LineItems);
+                    Stack<clsLineItem> lineItems = new Stack<clsLineItem>(lim.LineItems.Cast<clsLineItem>());
                     while (lineItems.Count != 0)
                     {
                         clsLineItem li = lineItems.Pop();
@@ -841,7 +843,7 @@ namespace ZALDETIA.UpdatePK
             }
             if (changeLine)
             {
-                Stack<clsLineItem> lineItems = new Stack<clsLineItem>(lim.LineItems);
+                Stack<clsLineItem> lineItems = new Stack<clsLineItem>(lim.LineItems.Cast<clsLineItem>());
                 while (lineItems.Count != 0 && changeLine)
                 {
                     clsLineItem li = lineItems.Pop();
@@ -2433,7 +2435,7 @@ namespace ZALDETIA.UpdatePK
                     }
                 }
                 var duringCopyLineItemBeforeUpdateParameter = new DuringCopyLineItemBeforeUpdateParameters(limAdded, quote, m_oAppObject);
-                DuringCopyLineItemBeforeUpdateReturn iCopyResult = m_oProgrammingPoints.DuringCopyLineItemBeforeUpdateWithOutput(duringCopyLineItemBeforeUpdateParameter);
+                DuringCopyLineItemBeforeUpdateResults iCopyResult = m_oProgrammingPoints.DuringCopyLineItemBeforeUpdateWithOutput(duringCopyLineItemBeforeUpdateParameter);
                 bool continueCopy = true;
                 // A programming point can suppress the price-override prompt, and both flags are
                 // then false. Otherwise cancelling that prompt stops the copy.

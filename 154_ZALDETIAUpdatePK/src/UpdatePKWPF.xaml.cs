@@ -15,6 +15,7 @@ using System.Xml.Linq;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia;
+using PKConversionErrorLevels = WeltaRia.PKConversionErrorLevels;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.UpdatePKBusinessLogic;
 using ZALDETIA.ApplicationObject;
@@ -1311,7 +1312,7 @@ namespace ZALDETIA.UpdatePK
         {
             //store the error result
             UpdatePKResult result = new UpdatePKResult();
-            PKConversionErrorLevels level = PKConversionErrorLevels.Fatal;
+            PKConversionErrorLevels level = PKConversionErrorLevels.FatalError;
             result.Errors.Add(new UpdatePKError(Message, level));
             string errorMessage = string.Empty;
             if (m_oResultLog == null)

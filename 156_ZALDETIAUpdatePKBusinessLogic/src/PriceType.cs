@@ -13,6 +13,7 @@ namespace ZALDETIA.UpdatePKBusinessLogic {
         Dealer,
         Customer,
         TwoStep,
+        SummaryPrice,
     }
 
     #endregion

@@ -13,7 +13,6 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.StockUnitBusinessLogic;
 using ZALDETIA.StockUnitDataAccess;
 
 namespace ZALDETIA.StockUnitConfigurator
@@ -514,7 +513,7 @@ namespace ZALDETIA.StockUnitConfigurator
                         // Only the first line item's type picks the configurator: Standard uses
                         // the standard configurator, every other type uses PDCore. LineItems must
                         // hold at least one entry.
-                        if (lim.LineItems[0].ConfiguratorType == ConfiguratorTypes.Standard)
+                        if (((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Standard)
                         {
                              configuratorStructUsed = m_oLDA.GetNewestVersion(m_oLDA.GetConfiguratorID(ConfiguratorTypes.Standard));
                         }
@@ -553,7 +552,7 @@ namespace ZALDETIA.StockUnitConfigurator
                         // applied.
                         cc.UseLatestPK = true; //Value passed through command string will not happen
 
-                        bool success = cc.UpdatePKToLatest(ref lim, ref cmdLine);
+                        bool success = cc.UpdatePKToLatest(ref lim, ref cmdLine, false, false, false, false, -1);
                         // Cell 1 is the quantity column only because of the designer's column
                         // order (SKU number, then quantity). Reordering the columns changes what
                         // is read here.

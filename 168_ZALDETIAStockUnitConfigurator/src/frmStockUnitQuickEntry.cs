@@ -514,13 +514,13 @@ namespace ZALDETIA.StockUnitConfigurator
 
                         // Normal stock units use the newest Normal configurator, and every other
                         // type uses the newest AdHoc one.
-                        if (su.ConfiguratorTypeEnumerated == StockUnitConfiguratorTypes.Normal)
+                        if (su.ConfiguratorTypeEnumerated == StockUnitConfiguratorTypes.WindowAndDoor)
                         {
-                            cs = this.m_oLDA.GetNewestVersion(this.m_oLDA.GetConfiguratorID(ConfiguratorTypes.Normal));
+                            cs = this.m_oLDA.GetNewestVersion(this.m_oLDA.GetConfiguratorID(ConfiguratorTypes.Standard));
                         }
                         else
                         {
-                            cs = this.m_oLDA.GetNewestVersion(this.m_oLDA.GetConfiguratorID(ConfiguratorTypes.AdHoc));
+                            cs = this.m_oLDA.GetNewestVersion(this.m_oLDA.GetConfiguratorID(ConfiguratorTypes.PDCore));
                         }
 
                         // Cells[1] is the quantity column only because of the designer's column

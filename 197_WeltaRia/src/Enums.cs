@@ -1083,7 +1083,8 @@ namespace WeltaRia
         TypeAnswerList = 51,
         TypeAnswerText = 52,
         editablemenu = 53,
-        multichoicemenu = 54
+        multichoicemenu = 54,
+        Note = 55
     }
 
     public enum QuickCodeTypes

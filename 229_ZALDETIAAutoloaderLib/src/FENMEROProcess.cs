@@ -296,6 +296,7 @@ namespace ZALDETIA.AutoloaderLib
 		{
 			Success = 0,
 			FileNotFound = 1,
+			ProcessNotFound = FileNotFound,
 		}
 
 		public FENMEROLaunchProcessResult(FENMEROLaunchProcessResult.FENMEROLaunchProcessResults result, Process process)

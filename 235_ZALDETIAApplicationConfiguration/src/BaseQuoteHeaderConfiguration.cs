@@ -19,7 +19,10 @@ namespace ZALDETIA.ApplicationConfiguration
             DatePicker = 2,
             Currency = 3,
             Checkbox = 4,
-            Button = 5
+            Button = 5,
+            // Named by 123 (BaseQuoteHeader): the same controls under its names, then two more.
+            TextBox = Text, Combo = ComboBox, Date = DatePicker, CheckBox = Checkbox, Checked = Checkbox,
+            DollarYear = 6, Label = 7
         }
 
         private Dictionary<string, BaseQuoteHeaderField> m_oFields;

@@ -45,6 +45,8 @@ namespace ZALDETIA.ApplicationPrefs
         public System.Globalization.CultureInfo InterfaceCulture { get; set; } = System.Globalization.CultureInfo.InvariantCulture;
         /// <summary>Keep the current (overridden) dealer price when a line is repriced.</summary>
         public bool KeepCurrentPrice { get; set; }
+        /// <summary>The client shipping address the user picks as the default for new quotes (empty: none).</summary>
+        public Guid DefaultShippingAddress { get; set; }
         /// <summary>Keep the current (overridden) customer price when a line is repriced.</summary>
         public bool KeepCurrentCustomerPrice { get; set; }
         /// <summary>Ask with the price override dialog instead of using the kept choices.</summary>
@@ -89,6 +91,43 @@ namespace ZALDETIA.ApplicationPrefs
         /// The folder of this machine's copy of the preferences (ending in a separator), set by the application object.
         /// </summary>
         public static string PreferencesDirectory { get; set; } = string.Empty;
+
+        /// <summary>How many quotes the user may have open at once; 0: the configuration's limit applies.</summary>
+        public int OpenQuoteLimit { get; set; }
+        /// <summary>The project tree filter the user picked instead of the configuration's; 0: none.</summary>
+        public int ProjectTreeFilterOverride { get; set; }
+
+        /// <summary>Drops the stored project list (when projects come only from the quotes).</summary>
+        public void ClearProjects()
+        {
+            ProjectsXML = string.Empty;
+        }
+
+        // The project grid's rows the user left expanded or collapsed, by user, then by row key.
+        private readonly System.Collections.Generic.Dictionary<string, System.Collections.Generic.Dictionary<string, bool>> m_oGridPreferences =
+            new System.Collections.Generic.Dictionary<string, System.Collections.Generic.Dictionary<string, bool>>();
+
+        public void ClearGridPreferencesForUser(string userId)
+        {
+            m_oGridPreferences.Remove(userId);
+        }
+
+        public void StoreUserGridPreference(string userId, string rowKey, bool expanded)
+        {
+            System.Collections.Generic.Dictionary<string, bool> rows;
+            if (!m_oGridPreferences.TryGetValue(userId, out rows))
+                m_oGridPreferences[userId] = rows = new System.Collections.Generic.Dictionary<string, bool>();
+            rows[rowKey] = expanded;
+        }
+
+        /// <summary>A copy of the user's stored row states (empty when none are stored).</summary>
+        public System.Collections.Generic.Dictionary<string, bool> GetUserGridPreference(Guid userId)
+        {
+            System.Collections.Generic.Dictionary<string, bool> rows;
+            return m_oGridPreferences.TryGetValue(userId.ToString(), out rows)
+                ? new System.Collections.Generic.Dictionary<string, bool>(rows)
+                : new System.Collections.Generic.Dictionary<string, bool>();
+        }
 
         private const string LocalFileName = "ApplicationPreferences.xml";
 
@@ -161,6 +200,19 @@ namespace ZALDETIA.ApplicationPrefs
             w.WriteStartElement("SelectedReportSettings");
             w.WriteRaw(SelectedReportSettings.GetSerialization());
             w.WriteEndElement();
+            w.WriteElementString("OpenQuoteLimit", OpenQuoteLimit.ToString(System.Globalization.CultureInfo.InvariantCulture));
+            w.WriteElementString("ProjectTreeFilterOverride", ProjectTreeFilterOverride.ToString(System.Globalization.CultureInfo.InvariantCulture));
+            w.WriteStartElement("GridPreferences");
+            foreach (var user in m_oGridPreferences)
+                foreach (var row in user.Value)
+                {
+                    w.WriteStartElement("Row");
+                    w.WriteAttributeString("User", user.Key);
+                    w.WriteAttributeString("Key", row.Key);
+                    w.WriteAttributeString("Expanded", row.Value.ToString());
+                    w.WriteEndElement();
+                }
+            w.WriteEndElement();
             w.WriteEndElement();
             w.Flush();
             w.Close();
@@ -226,6 +278,13 @@ namespace ZALDETIA.ApplicationPrefs
                     case "ProjectTreeGridSettings": if (n.FirstChild != null) ProjectTreeGridSettings.LoadSerialization(n.FirstChild); break;
                     case "ResetVendorPricingPref": ResetVendorPricingPref = (IndependentPricingOptions)int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
                     case "SelectedReportSettings": if (n.FirstChild != null) SelectedReportSettings.LoadSerialization(n.FirstChild); break;
+                    case "OpenQuoteLimit": OpenQuoteLimit = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
+                    case "ProjectTreeFilterOverride": ProjectTreeFilterOverride = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
+                    case "GridPreferences":
+                        m_oGridPreferences.Clear();
+                        foreach (XmlNode row in n.ChildNodes)
+                            StoreUserGridPreference(row.Attributes["User"].Value, row.Attributes["Key"].Value, bool.Parse(row.Attributes["Expanded"].Value));
+                        break;
                 }
             }
         }

@@ -21,7 +21,11 @@ namespace WeltaRia.ProgrammingPoints
         LineItemInfo,
         CallUpdateMargin = 10,
         // Named by 078 QuoteHeaderControl2 (the same number in BeforeUpdateMarginParametersTypes).
-        DuringQuoteHeaderUpdate = 11
+        DuringQuoteHeaderUpdate = 11,
+        // Named by 123 baseMainControl (the same numbers in BeforeUpdateMarginParametersTypes).
+        OnMarkupTypeChange = 12, RunningUpdatePK = 13,
+        // Named by 009 (WeltaRia.ClientApplication).
+        CopyLineItemMaster = 14, CopyLineItem = 15, NEWITEM = 16
     }
 
     public class AfterUpdateMarginParameters : BaseLineItemProgrammingPointParams

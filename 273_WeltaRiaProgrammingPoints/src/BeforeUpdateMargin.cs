@@ -19,7 +19,11 @@ namespace WeltaRia.ProgrammingPoints
         LineItemInfo,
         CallUpdateMargin = 8,
         // Named by 078 QuoteHeaderControl2 (the same number in AfterUpdateMarginParametersTypes).
-        DuringQuoteHeaderUpdate = 11
+        DuringQuoteHeaderUpdate = 11,
+        // Named by 123 baseMainControl (the same numbers in AfterUpdateMarginParametersTypes).
+        OnMarkupTypeChange = 12, RunningUpdatePK = 13,
+        // Named by 009 (WeltaRia.ClientApplication).
+        CopyLineItemMaster = 14, CopyLineItem = 15, NEWITEM = 16
     }
 
     /// <summary>

@@ -30,6 +30,8 @@ namespace WeltaRia.ProgrammingPoints
         /// <summary>
         /// Appended last so the numeric values of earlier members stay the same.
         /// </summary>
-        CloseQuote
+        CloseQuote,
+        // Named by 009 (Form1).
+        CloseCurrentQuote = CloseQuote + 1, ContinueDefault, ContinueProcessing, CreateChild, CreateParent, PerformCheckForCanOpenQuoteAndCallNewQuote, PerformCheckForCanOpenQuoteAndCallNewQuoteUsingClone, RefreshLinesForCurrentQuote, StopDefault
     }
 }

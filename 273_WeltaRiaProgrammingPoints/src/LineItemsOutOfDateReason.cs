@@ -20,6 +20,7 @@ namespace WeltaRia.ProgrammingPoints
         LeadTimesOutOfDate = 0x0040,
         TouchQuoteBuild = 0x0080,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        IsDealerLine = 0x100, IsLeadTimePriceProjected = 0x200, IsLockedLine = 0x400, IsOOSLine = 0x800, IsOutOfDate = 0x1000, MIN_PKVERSION = 0x2000
+        IsDealerLine = 0x100, IsLeadTimePriceProjected = 0x200, IsLockedLine = 0x400, IsOOSLine = 0x800, IsOutOfDate = 0x1000, MIN_PKVERSION = 0x2000,
+        DealerPricingLogicHasChanged = 0x4000
     }
 }

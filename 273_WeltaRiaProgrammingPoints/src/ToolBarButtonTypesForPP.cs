@@ -20,6 +20,8 @@ namespace WeltaRia.ProgrammingPoints
         NewQuote = 12,
         OpenQuote = 13,
         FindQuote = 14,
-        CreateAlternate = 15
+        CreateAlternate = 15,
+        // Named by 009 (Form1).
+        Cert = Certify, Close = CloseQuote, Eng = Engineering, Save = SaveQuote, SaveAs = SaveQuoteAs, Copy = CopyQuote, New = NewQuote, Open = OpenQuote, Find = FindQuote, Leadtime = LeadTime, Booking = Book, ContractBook = 16, WiraButton
     }
 }

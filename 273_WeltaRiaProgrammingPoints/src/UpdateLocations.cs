@@ -15,6 +15,9 @@ namespace WeltaRia.ProgrammingPoints
         LoadTouchQuoteForWindows = 7,
         Unknown = 8,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        fromOrderFlow = 9
+        fromOrderFlow = 9,
+		Configurator = 10,
+        // Named by 009 (Form1).
+        AlwaysWhenLoadingQuote = 11, Booking, DuringPrint, General, POWindow, Price, UpdatePKCopyOperation, UpdateQuoteIfNeeded
     }
 }

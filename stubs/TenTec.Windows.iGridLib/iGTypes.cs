@@ -7,8 +7,8 @@ using System.Windows.Forms;
 namespace TenTec.Windows.iGridLib
 {
     public enum iGSortOrder { None, Ascending, Descending }
-    public enum iGSortType { Default, ByValue, ByText, ByImageIndex, Custom, CustomCompareMethod, String }
-    public enum iGRowType { Normal, AutoGroupRow }
+    public enum iGSortType { Default, ByValue, ByText, ByImageIndex, Custom, CustomCompareMethod, String, ByAuxValue, DateTimeOutlookStyle, CaseSensitive }
+    public enum iGRowType { Normal, AutoGroupRow, AutoGroup = AutoGroupRow }
     public enum iGCellType { Text, Check, CheckBox = Check, Bool }
     public enum iGBool { NotSet, True, False }
     [Flags] public enum iGCellFlags { None = 0, DisplayText = 1, DisplayImage = 2 }
@@ -67,7 +67,10 @@ namespace TenTec.Windows.iGridLib
         public iGContentAlignment ImageAlign { get; set; }
         public ImageList ImageList { get; set; }
         public string Name { get; set; }
+        public Font Font { get; set; }
+        public iGColHdrFlags Flags { get; set; } = iGColHdrFlags.DisplayText;
     }
+    [Flags] public enum iGColHdrFlags { None = 0, DisplayText = 1, DisplayImage = 2 }
 
     public class iGColHdrStyleDesign : iGColHdrStyle { }
     public class iGCellStyleDesign : iGCellStyle { }
@@ -101,7 +104,7 @@ namespace TenTec.Windows.iGridLib
     public class iGRowHeader { public bool Visible { get; set; } public int Width { get; set; } }
     public class iGTreeLines { public Color Color { get; set; } public bool Visible { get; set; } = true; }
     public class iGGroupBox { public bool Visible { get; set; } }
-    public class iGScrollBar { public int Value { get; set; } public int Maximum { get; set; } }
+    public class iGScrollBar { public int Value { get; set; } public int Maximum { get; set; } public int SmallChange { get; set; } = 1; }
     public class iGPenStyle { public int Width { get; set; } = 1; }
 
     public class iGGridLines
@@ -121,6 +124,8 @@ namespace TenTec.Windows.iGridLib
         public int ColIndex { get; set; }
         public object Value { get; set; }
     }
+
+    public delegate void iGCustomGroupValueEventHandler(object sender, iGCustomGroupValueEventArgs e);
 
     public class iGCellDynamicFormattingEventArgs : EventArgs
     {
@@ -215,7 +220,9 @@ namespace TenTec.Windows.iGridLib
     public class iGAfterRowStateChangedEventArgs : EventArgs
     {
         public iGAfterRowStateChangedEventArgs(int rowIndex) { RowIndex = rowIndex; }
+        public iGAfterRowStateChangedEventArgs(int rowIndex, bool expanded) { RowIndex = rowIndex; Expanded = expanded; }
         public int RowIndex { get; }
+        public bool Expanded { get; }
     }
     public delegate void iGAfterRowStateChangedEventHandler(object sender, iGAfterRowStateChangedEventArgs e);
     public class iGStartDragCellEventArgs : iGCellEventArgs { public iGStartDragCellEventArgs(int r, int c) : base(r, c) { } }

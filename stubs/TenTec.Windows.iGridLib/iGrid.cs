@@ -146,10 +146,22 @@ namespace TenTec.Windows.iGridLib
         }
 
         protected virtual void OnSelectionChanged(EventArgs e) { SelectionChanged?.Invoke(this, e); }
-        protected virtual void OnBeforeContentsSorted(EventArgs e) { }
-        protected virtual void OnAfterContentsSorted(EventArgs e) { }
-        protected virtual void OnBeforeContentsGrouped(EventArgs e) { }
-        protected virtual void OnAfterContentsGrouped(EventArgs e) { }
+        protected virtual void OnBeforeContentsSorted(EventArgs e) { BeforeContentsSorted?.Invoke(this, e); }
+        protected virtual void OnAfterContentsSorted(EventArgs e) { AfterContentsSorted?.Invoke(this, e); }
+        protected virtual void OnBeforeContentsGrouped(EventArgs e) { BeforeContentsGrouped?.Invoke(this, e); }
+        protected virtual void OnAfterContentsGrouped(EventArgs e) { AfterContentsGrouped?.Invoke(this, e); }
+        public event EventHandler BeforeContentsSorted;
+        public event EventHandler AfterContentsSorted;
+        public event EventHandler BeforeContentsGrouped;
+        public event EventHandler AfterContentsGrouped;
+        public event iGCustomGroupValueEventHandler CustomGroupValue;
+        public event iGCellMouseEnterLeaveEventHandler CellMouseLeave;
+        /// <summary>The styles of the group rows, one a grouping level.</summary>
+        public iGCellStyle[] GroupRowLevelStyles { get; set; } = new iGCellStyle[0];
+        /// <summary>The stand-in edits no cell in place.</summary>
+        public bool IsEditing { get { return false; } }
+        /// <summary>The area under the column header where the rows are drawn.</summary>
+        public Rectangle CellsAreaBounds { get { int top = Header.Visible ? Header.Height : 0; return new Rectangle(0, top, Width, Math.Max(0, Height - top)); } }
         protected virtual void OnCustomSort(iGCustomSortEventArgs e) { }
         protected virtual void OnCustomGroupValue(iGCustomGroupValueEventArgs e) { }
         protected virtual void OnCellDynamicFormatting(iGCellDynamicFormattingEventArgs e) { }
@@ -200,6 +212,13 @@ namespace TenTec.Windows.iGridLib
         public int MaxWidth { get; set; }
         public void AutoWidth() { }
         public bool ShowWhenGrouped { get; set; }
+        public bool AllowGrouping { get; set; } = true;
+        public bool AllowSizing { get; set; } = true;
+        public bool CustomGrouping { get; set; }
+        /// <summary>The column's place in the grid's GroupObject (-1: not grouped).</summary>
+        public int GroupIndex { get { return Grid == null ? -1 : Grid.GroupObject.IndexOf(Index); } }
+        /// <summary>Fits the width to the cells of a row range; the stand-in measures no text.</summary>
+        public void AutoWidth(int firstRowIndex, int rowCount, bool includeHeader) { }
         /// <summary>The column's cells, by row index.</summary>
         public iGColCellCollection Cells { get { return new iGColCellCollection(this); } }
         internal iGrid Grid { get; set; }
@@ -237,6 +256,7 @@ namespace TenTec.Windows.iGridLib
         }
 
         public bool KeyExists(string key) { return this[key] != null; }
+        public iGCol FromOrder(int order) { return m_oCols.Find(c => c.Order == order); }
         public iGCol Add() { return Add(null, null); }
         public iGCol Add(string key, string text, iGColPattern pattern)
         {
@@ -303,6 +323,18 @@ namespace TenTec.Windows.iGridLib
         public bool Visible { get; set; } = true;
         public iGTreeButtonState TreeButton { get; set; }
         public void AutoHeight() { }
+        /// <summary>The row's top in the grid: the heights of the visible rows above it, under the header.</summary>
+        public int Y
+        {
+            get
+            {
+                int y = m_oGrid.CellsAreaBounds.Y;
+                for (int i = 0; i < Index; i++) if (m_oGrid.Rows[i].Visible) y += m_oGrid.Rows[i].Height;
+                return y;
+            }
+        }
+        /// <summary>The stand-in draws and scrolls nothing, so every row counts as shown.</summary>
+        public void EnsureVisible() { }
         private iGRowPattern m_oPattern;
         /// <summary>Setting a pattern gives the row the pattern's style, height, level and tree button.</summary>
         public iGRowPattern Pattern
@@ -366,6 +398,19 @@ namespace TenTec.Windows.iGridLib
 
         public iGRow this[string key] { get { return m_oRows.Find(r => r.Key == key); } }
         public bool KeyExists(string key) { return this[key] != null; }
+        /// <summary>The visible row at a Y position in the grid (null above or below the rows).</summary>
+        public iGRow FromY(int y) { int rowIndex, yDiff; return FromY(y, out rowIndex, out yDiff); }
+        public iGRow FromY(int y, out int rowIndex, out int yDiff)
+        {
+            foreach (iGRow row in m_oRows)
+            {
+                if (!row.Visible) continue;
+                int top = row.Y;
+                if (y >= top && y < top + row.Height) { rowIndex = row.Index; yDiff = y - top; return row; }
+            }
+            rowIndex = -1; yDiff = 0;
+            return null;
+        }
         public iGRow Add() { return Insert(m_oRows.Count); }
         public iGRow Add(iGRowPattern pattern) { return Insert(m_oRows.Count, pattern); }
         public iGRow Insert(int index, iGRowPattern pattern)
@@ -436,6 +481,20 @@ namespace TenTec.Windows.iGridLib
 
         public iGCell this[int rowIndex, int colIndex] { get { return m_oGrid.Rows[rowIndex].Cells[colIndex]; } }
         public iGCell this[int rowIndex, string colKey] { get { return m_oGrid.Rows[rowIndex].Cells[colKey]; } }
+        /// <summary>The cell at a point in the grid (null outside the cells).</summary>
+        public iGCell FromPoint(int x, int y)
+        {
+            iGRow row = m_oGrid.Rows.FromY(y);
+            if (row == null) return null;
+            int left = 0;
+            foreach (iGCol col in m_oGrid.Cols)
+            {
+                if (!col.Visible) continue;
+                if (x >= left && x < left + col.Width) return row.Cells[col.Index];
+                left += col.Width;
+            }
+            return null;
+        }
         public IEnumerator<iGCell> GetEnumerator() { foreach (iGRow row in m_oGrid.Rows) foreach (iGCell cell in row.Cells) yield return cell; }
         System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator() { return GetEnumerator(); }
     }
@@ -466,6 +525,20 @@ namespace TenTec.Windows.iGridLib
         public object DropDownControl { get; set; }
         public Type ValueType { get; set; }
         public iGBool SingleClickEdit { get; set; }
+        /// <summary>A second value the cell keeps beside the shown one (sorting by it: iGSortType.ByAuxValue).</summary>
+        public object AuxValue { get; set; }
+        public iGCol Col { get { return m_oCol; } }
+        /// <summary>The cell's rectangle in the grid.</summary>
+        public Rectangle Bounds
+        {
+            get
+            {
+                if (Row == null || m_oCol == null) return Rectangle.Empty;
+                int left = 0;
+                foreach (iGCol col in Row.Grid.Cols) { if (col == m_oCol) break; if (col.Visible) left += col.Width; }
+                return new Rectangle(left, Row.Y, m_oCol.Width, Row.Height);
+            }
+        }
 
         public string Text
         {
@@ -521,6 +594,10 @@ namespace TenTec.Windows.iGridLib
             return Add(Grid.Cols[colKey].Index, iGSortOrder.Ascending, iGSortType.Default);
         }
         public iGSortItem this[int index] { get { return m_oItems[index]; } }
+        public iGSortItem Add(string colKey, iGSortOrder order)
+        {
+            return Add(Grid.Cols[colKey].Index, order, iGSortType.Default);
+        }
 
         public iGSortItem Add(int colIndex, iGSortOrder order, iGSortType type)
         {
@@ -530,6 +607,7 @@ namespace TenTec.Windows.iGridLib
         }
 
         public bool Contains(int colIndex) { return IndexOf(colIndex) >= 0; }
+        public bool Contains(string colKey) { iGCol col = Grid.Cols[colKey]; return col != null && Contains(col.Index); }
         public int IndexOf(int colIndex) { return m_oItems.FindIndex(i => i.ColIndex == colIndex); }
         public void Clear() { m_oItems.Clear(); }
     }

@@ -8,5 +8,7 @@ namespace ZALDETIA.CommonLibrary
         public string Name { get; set; }
         public string Value { get; set; }
         public bool Visible { get; set; }
+        // The questions this answer filters (by name).
+        public clsPrefAnswerFilter AnswerFilter { get; } = new clsPrefAnswerFilter();
     }
 }

@@ -8,6 +8,8 @@ namespace ZALDETIA.CommonLibrary
     public class clsPrefHeader
     {
         public string Name { get; set; }
+        // The client whose preferences these are; Guid.Empty for none.
+        public System.Guid ClientID { get; set; }
         public List<clsPrefQuestion> Questions { get; } = new List<clsPrefQuestion>();
 
         public void AddQuestion(clsPrefQuestion question) => Questions.Add(question);

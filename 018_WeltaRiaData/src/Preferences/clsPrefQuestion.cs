@@ -11,6 +11,11 @@ namespace ZALDETIA.CommonLibrary
         public string Name { get; set; }
         public WeltaRia.QuestionTypes QuestionType { get; set; }
         public List<clsPrefAnswer> Answers { get; } = new List<clsPrefAnswer>();
+        // Shown in the preferences' property grid: the color marking a filtered question, its default answer's name,
+        // and whether it is shown at all.
+        public System.Drawing.Color Color { get; set; } = System.Drawing.Color.White;
+        public string DefaultAnswer { get; set; } = string.Empty;
+        public bool Visible { get; set; } = true;
 
         public void AddAnswer(clsPrefAnswer answer) => Answers.Add(answer);
     }

@@ -4,11 +4,12 @@ using System.Windows.Forms;
 using System.Drawing;
 using SHDocVw;
 using System.Collections.Generic;
+using ZALDETIA.CommonLibrary;
 
 namespace ZALDETIA.GeneralUI
 {
     [Obsolete("This control will always use IE, which is no longer supported by Microsoft. Use CommonUI.ctlParadigmWebView instead.")]
-    public partial class ctlFENMEROWebBrowser : WebBrowser
+    public partial class ctlFENMEROWebBrowser : System.Windows.Forms.WebBrowser
     {
         private SHDocVw.WebBrowser m_activeXBrowser;
         /// <summary>

@@ -132,6 +132,12 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
                 RunReport = 10053,
                 Add = 10054,
                 // Named by 078 (CenterpointQuoteControls).
-                ContactDragDrop = ContactDraggingDropping, ClientChange = 27
+                ContactDragDrop = ContactDraggingDropping, ClientChange = 27,
+        // Named by 154 (UpdatePK).
+        Default = 28, ChargeLine = 29,
+        // Named by 123 (BaseQuoteHeader).
+        EffectiveDateOverrideSwitch = 10055,
+                // Named by 009 (WeltaRia.ClientApplication).
+                CopyLineItemWithSetupCharge = 10056
 	}
 }

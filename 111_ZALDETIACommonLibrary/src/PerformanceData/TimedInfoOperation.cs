@@ -103,6 +103,8 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 	    Wrapping = 10063,
 	    jiNotSet = 10064,
 		Save = QuoteSave,
-		OrderConfigsInQuote = 10065
+		OrderConfigsInQuote = 10065,
+		// Named by 009 (WeltaRia.ClientApplication).
+		CopyLineItemMaster = 10066
 	}
 }

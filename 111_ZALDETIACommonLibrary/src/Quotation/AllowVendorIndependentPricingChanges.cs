@@ -13,6 +13,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 078 (CenterpointQuoteControls).
         AllowAllVendorChanges = 5,
         // Members the business logic names (appended).
-        NoDependentVendorPricing = 6
+        NoDependentVendorPricing = 6,
+        // Named by 009 (WeltaRia.ClientApplication).
+        Standard = 7
     }
 }

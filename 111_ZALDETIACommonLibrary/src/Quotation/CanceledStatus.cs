@@ -12,6 +12,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Canceled = True,
 		IsActive = False,
 		Yes = True,
-		Uncancel = False
+		Uncancel = False,
+		Cancelled = True,
+		// Named by 123 (BaseQuoteHeader).
+		Deleted = 2,
+		// Named by 009 (WeltaRia.ClientApplication).
+		Uncanceled = False
 	}
 }

@@ -27,6 +27,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	    FieldData = 17,
 	    ShippingRevision = 18,
         // Named by 123 (BaseQuoteHeader).
-        CloseCoupling = 19
+        CloseCoupling = 19,
+        Pad = 20
 	}
 }

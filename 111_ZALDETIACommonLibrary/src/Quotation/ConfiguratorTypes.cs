@@ -134,6 +134,14 @@ namespace ZALDETIA.CommonLibrary
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         PDCore = 216,
         // Named by 078 (CenterpointQuoteControls).
-        StockUnitConfigurator = 217
+        StockUnitConfigurator = 217,
+        // Named by 154 (UpdatePK).
+        CancellationPenalty = CancelFee, Normal = Standard, ItemMaster = 218, CountWithinLineItem = 219, OptionList = 220,
+        // Named by 109 (TrackingShared's sales order display).
+        CUT_TO_LENGTH = 221, BIRDSOFT = 222,
+        // Named by 123 (BaseQuoteHeader).
+        Inventory = 223, Orders = 224,
+        // Named by 009 (WeltaRia.ClientApplication).
+        WinDoor = WindowAndDoor, Manual = ManualLineType, Accessory = ACCESSORY, Cabinets = Cabinetry, CancellationFee = CancelFee, Misc = 225, AccessoryFrenchDoor = 226, Stone = 227
     }
 }

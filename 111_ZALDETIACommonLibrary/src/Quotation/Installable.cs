@@ -20,6 +20,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 233's global changes: the install line itself; install/ship and sell/install lines.
 		InstallationItem = IsInstallaLine,
 		InstallShip = 11,
-		SellInstall = 12
+		SellInstall = 12,
+		ServiceAppointment = 13,
+		// Named by 123 (BaseQuoteHeader).
+		Install = 14
 	}
 }

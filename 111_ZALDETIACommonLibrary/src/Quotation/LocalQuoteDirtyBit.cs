@@ -20,6 +20,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		ForceDirtyBit = SaveOnLocalServer + 1, ContentDirty = UploadToServer,
         LocalLinePrice = UploadToCache, NoBitSet = None, Child = JustUploadChildQuoteFlag,
 		Clean_ClientAndServer = 9,
-		Clean_ClientOnly = 10
+		Clean_ClientOnly = 10,
+		// Named by 009 (WeltaRia.ClientApplication).
+		DirtyQuote = UploadToServer
 	} 
 }

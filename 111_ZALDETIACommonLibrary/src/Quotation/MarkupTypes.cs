@@ -29,6 +29,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 009 (line copy).
         DiscountType = Discount, Replace = 15, TotalMarkup = 16,
         // Named by 078 (CenterpointQuoteControls).
-        NoContactPreference = 17
+        NoContactPreference = 17,
+        // Named by 123 (BaseQuoteHeader).
+        Multiplier = 18, PriceMatrix = 19
 	}
 }

@@ -7,6 +7,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	{
 		Quote,
 		Order,
-		Ship
+		Ship,
+		// Named by 009 (WeltaRia.ClientApplication).
+		NotApplicable
 	}
 }

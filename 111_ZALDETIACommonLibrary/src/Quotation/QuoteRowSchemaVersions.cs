@@ -24,5 +24,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		SchemaVersionTwo = VersionTwo,
 		v2SavedFromWTSPDAOrLater = VersionTwo,
 		CurrentVersion = VersionTwo,
+		// Named by 009 (WeltaRia.ClientApplication).
+		SMARTLINEITEM = 7
 	}
 }

@@ -151,6 +151,14 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	    SpecialOrder = 172,
 	    // Named by 009 (the project tree/grid and Form1): the same statuses under their names there, then new ones.
 	    QuoteCancelled = Canceled, QuoteCertified = Certified, QuoteArchived = Archived, QuoteOrderHold = OrderHeld, QuoteSpecialOrder = SpecialOrder, PendingBooking = PendingBooked, PendingPrepaidNumberEntry = PendingPrePayNumber, WaitingForVerification = PendingVerification,
-	    RubberStampNotYetProcessed = 173, Prospect, PendingOrderUploadError, WaitingForSpecialOrder, ReadyToCreateWebOrderJD, PendingScratchError, PendingOrderWithErrors, PendingOrderProcessing, Bid, QuoteOnHold, PendingOrderSubmission, PendingOrderConfirmation, Dirty, Waiting_On_Engineering, VerificationRequested, SPECIALORDERSENT, SENTTOADMIN, RECEIVEDFROMADMIN, PendingReverification, PendingOrderTransmission, OrderTransmitted, OrderProcessing, OrderPlaced, Memo, Executed, Credit
+	    RubberStampNotYetProcessed = 173, Prospect, PendingOrderUploadError, WaitingForSpecialOrder, ReadyToCreateWebOrderJD, PendingScratchError, PendingOrderWithErrors, PendingOrderProcessing, Bid, QuoteOnHold, PendingOrderSubmission, PendingOrderConfirmation, Dirty, Waiting_On_Engineering, VerificationRequested, SPECIALORDERSENT, SENTTOADMIN, RECEIVEDFROMADMIN, PendingReverification, PendingOrderTransmission, OrderTransmitted, OrderProcessing, OrderPlaced, Memo, Executed, Credit,
+		// Named by 154 (UpdatePK).
+		Pending = PENDING, Proposal = Credit + 1, ReorderPO, UpdateInProcess,
+		// Named by 109 (TrackingShared's sales order display).
+		PO_RECEIVED,
+		// Named by 123 (BaseQuoteHeader).
+		AccessKeyCreated = 203, ApprovalCreated, CommitRequest, Copy, Created, CreatedViaParadigm, Credit_Hold, CustomerWaiting, DealerApproved, DealerWaiting, ExternalDealerWaiting, ExternalPreview, ExternalQuote, FInv, Imported_ZALDETIACenterPoint_Net, Imported_ZALDETIACenterPoint_Net_Accepted, OnLinePreView, OnLinePreViewCreation, OrderedSumbitted, OrderedUnsubmitted, Orphaned, PossibleChanges, Purged, ReOrder, ReadyForReview, ResendQuote, Uncertified, Voided, VoidedStruckOff,
+        // Named by 009 (WeltaRia.ClientApplication).
+        QuoteOrdered = quoteOrdered
 	}
 }

@@ -16,6 +16,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 078 (CenterpointQuoteControls).
         DealerQuote = 11,
         // Named by 078 (CenterpointQuoteControls).
-        TwoStepPO = 12
+        TwoStepPO = 12,
+        // Named by 009 (WeltaRia.ClientApplication).
+        SalesOrder = 13
     }
 }

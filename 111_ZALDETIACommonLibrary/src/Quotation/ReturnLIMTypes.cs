@@ -13,6 +13,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
         Unread = 4,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         ReturnLimSubtotalsReversed = 5,
-        ReturnLIM = Return
+        ReturnLIM = Return,
+        NoReturnLIM = None,
+        CreditLine = 6,
+        // Named by 009 (WeltaRia.ClientApplication).
+        NotReturn = None, ReturnAll = 7
     }
 }

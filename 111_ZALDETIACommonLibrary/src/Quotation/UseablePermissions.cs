@@ -19,6 +19,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		CannotUseOutsideDateRange = 5, NotInDateRangeForPricing, NotInDateRangeForShipping, NotUseable, PromptUseable, RequiresFeedback, RestrictedUseable, UnavailableCost,
 		// Named by 123 baseShippingControl (the line may be edited and deleted).
 		EditAndDelete,
-		Useable = Valid
+		Useable = Valid,
+		PermissionGranted = Valid,
+		// Named by 009 (WeltaRia.ClientApplication).
+		ProductGroupFiltering = NotValidForProductGroup, InvalidPricing = PricingNotValid, StartStopDates = NotValidForStartStopDate
 	}
 }

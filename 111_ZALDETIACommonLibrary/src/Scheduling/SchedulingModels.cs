@@ -188,7 +188,12 @@ namespace ZALDETIA.CommonLibrary.Scheduling
         WIP = InProduction,
         Unscheduled = NotScheduled,
         WOStart = 11,
-        Released = 12
+        Released = 12,
+        // Named by 109 (TrackingShared's sales order display).
+        SCHEDULED = Scheduled,
+        PARTIALLY_SCHEDULED = 13,
+        // Named by 009 (WeltaRia.ClientApplication).
+        Cancelled = Canceled
     }
     public enum SchedulerChangeStartDateOption
     {

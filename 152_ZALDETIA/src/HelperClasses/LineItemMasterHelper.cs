@@ -1050,7 +1050,7 @@ namespace ZALDETIA.HelperClasses
             return true;
         }
 
-        public static clsLineItemMaster CreateLIMObjectForNewLine(clsQuotation quote, bool calledFromPurchaseView, clsApplicationObject appObj, int? lineNumber)
+        public static clsLineItemMaster CreateLIMObjectForNewLine(clsQuotation quote, bool calledFromPurchaseView, clsApplicationObject appObj, int? lineNumber = null)
         {
             if (lineNumber == null)
             {

@@ -33,6 +33,7 @@ namespace PrefsGlobalChangesResources
         }
 
         internal static string ACommentIsRequiredForThisReasonCode { get { return ResourceManager.GetString("ACommentIsRequiredForThisReasonCode", resourceCulture); } }
+        internal static string WSDimension { get { return ResourceManager.GetString("WSDimension", resourceCulture); } }
         internal static string AllBrands { get { return ResourceManager.GetString("AllBrands", resourceCulture); } }
         internal static string And { get { return ResourceManager.GetString("And", resourceCulture); } }
         internal static string ApplyChanges { get { return ResourceManager.GetString("ApplyChanges", resourceCulture); } }

@@ -1424,7 +1424,7 @@ namespace ZALDETIA.QuotePreferences
                 // For client headers, the stored answer is looked up among the question's answers
                 // and shown by its display text. If it is not found, the stored text is shown as
                 // is.
-                ZALDETIA.CommonLibrary.clsPrefAnswer pa = oQuestion.Answers[sAnswerToUse];
+                ZALDETIA.CommonLibrary.clsPrefAnswer pa = oQuestion.Answers.Find(a => a.Name == sAnswerToUse);
                 if (pa != null)
                 {
                   sAnswerForDisplay = pa.ToString();
@@ -1435,7 +1435,7 @@ namespace ZALDETIA.QuotePreferences
               oProp = new DorroTo.PropControl.PropAttributeItem(((ZALDETIA.CommonLibrary.clsPrefQuestion)oQuestion).ToString(), sAnswerForDisplay);
 
               // Choice and Note questions pick from a list; other types use Item.
-              if (oQuestion.QuestionType == ZALDETIA.CommonLibrary.QuestionTypes.Choice || oQuestion.QuestionType == ZALDETIA.CommonLibrary.QuestionTypes.Note)
+              if (oQuestion.QuestionType == WeltaRia.QuestionTypes.Choice || oQuestion.QuestionType == WeltaRia.QuestionTypes.Note)
               {
                 oProp.Type = DorroTo.PropControl.PropAttributeType.PredefinedList;
               }

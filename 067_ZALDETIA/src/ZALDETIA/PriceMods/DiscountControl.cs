@@ -120,7 +120,7 @@ namespace ZALDETIA.PriceMods
 							item = new PropAttributeItem(PriceMod.DisplayName + this.GetDiscountAmount(m_dListPrice, double.Parse(PriceMod.Value)), dValue.ToString("N2"));
 						else
 							item = new PropAttributeItem(PriceMod.DisplayName, PriceMod.Value);
-						item.Type = PropAttributeType.ReadOnly;
+						item.Type = PropAttributeType.StaticText;
 						propControlData.AddCategoryAttribute(m_gDiscountCategoryID, ref item);
 					}
 				}
@@ -145,7 +145,7 @@ namespace ZALDETIA.PriceMods
 					else
 						item = new PropAttributeItem(PriceMod.DisplayName, PriceMod.Value);
 
-					item.Type = PropAttributeType.ReadOnly;
+					item.Type = PropAttributeType.StaticText;
 					propControlData.AddCategoryAttribute(m_gPriceModCategoryID, ref item);
 				}
 			}
@@ -205,7 +205,7 @@ namespace ZALDETIA.PriceMods
 				else
 					item = new PropAttributeItem(priceMod.DisplayName, priceMod.Value);
 
-				item.Type = PropAttributeType.ReadOnly;
+				item.Type = PropAttributeType.StaticText;
 				propControlData.AddCategoryAttribute(m_gPriceModCategoryID, ref item);
 
 				propControlData.UpdateMe();
@@ -239,7 +239,7 @@ namespace ZALDETIA.PriceMods
 				else
 					item = new PropAttributeItem(priceMod.DisplayName, priceMod.Value);
 
-				item.Type = PropAttributeType.ReadOnly;
+				item.Type = PropAttributeType.StaticText;
 				propControlData.AddCategoryAttribute(m_gDiscountCategoryID, ref item);
 
 				propControlData.UpdateMe();

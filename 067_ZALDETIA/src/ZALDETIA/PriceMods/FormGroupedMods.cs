@@ -1,7 +1,6 @@
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonUI;
 using ZALDETIA.User;
 using System;
 using System.Collections;

@@ -178,12 +178,12 @@ public class LineItemDiscountsShared
             // single margin update.
             if (!programmingPoints.DoesTieredPricingExistForBrand(reprice) && !LineItem.DoesTieredPricingExist())
             {
-                var updatePrices = new BeforeUpdateMarginParameters(BeforeUpdateMarginParametersTypes.LineItemDetails, Quote, LIM, LineItem, AppObject);
+                var updatePrices = new BeforeUpdateMarginParameters(BeforeUpdateMarginParametersTypes.LineItem, Quote, LIM, LineItem, AppObject);
                 programmingPoints.BeforeUpdateMargin(updatePrices);
 
-                AppObject.UpdateMarginFromQuote(LIM, LineItem, Quote, true, bUseAllHeaderSalesPromotions: false, UseCustomerListPriceCodes);
+                AppObject.UpdateMarginFromQuote(LIM, LineItem, Quote, true, false, UseCustomerListPriceCodes);
 
-                var afterUpdatePrices = new AfterUpdateMarginParameters(AfterUpdateMarginParametersTypes.LineItemDetails, Quote, LIM, LineItem, AppObject);
+                var afterUpdatePrices = new AfterUpdateMarginParameters(AfterUpdateMarginParametersTypes.LineItem, Quote, LIM, LineItem, AppObject);
                 programmingPoints.AfterUpdateMargin(afterUpdatePrices);
             }
             else

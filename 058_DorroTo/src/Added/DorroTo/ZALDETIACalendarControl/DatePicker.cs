@@ -55,6 +55,29 @@ namespace DorroTo.ZALDETIACalendarControl
             return DateTime.MinValue;
         }
 
+        // The first available day from today on: 123's name for NextAvailDate.
+        public DateTime FirstAvailDate() => NextAvailDate();
+
+        // The set date if ExcludedDays lets it through, else the first day after it that does (MinValue if none);
+        // no date set stays MinValue.
+        public DateTime GetAvailDate()
+        {
+            if (value == DateTime.MinValue) return value;
+            DateTime day = value;
+            for (int i = 0; i < 3660 && day < DateTime.MaxValue.Date; i++, day = day.AddDays(1))
+                if (!ExcludedDays.IsExcluded(day)) return day;
+            return DateTime.MinValue;
+        }
+
+        // Sets the date and raises DateChanged even when the date stays the same.
+        public void SetDateAndFireEvent(DateTime date)
+        {
+            if ((date == DateTime.MinValue ? date : date.Date) == value)
+                DateChanged?.Invoke(this, EventArgs.Empty);
+            else
+                Value = date;
+        }
+
         // A date the user picks: refused (the shown date goes back) when it is excluded and the days are locked.
         private void Pick(DateTime date)
         {

@@ -22,6 +22,8 @@ namespace ZALDETIA.CommonLibrary
         PartialDiscount = CustomerListPrice,
         Site = CustomerListPrice,
         Pricing = CustomerListPrice,
-        FinalBuild = Discount
+        FinalBuild = Discount,
+        Preferences = Discount,
+        CustomListPrice = CustomerListPrice
     }
 }

@@ -10,6 +10,13 @@ namespace ZALDETIA.CommonLibrary
             return System.Globalization.CultureInfo.CurrentCulture.TextInfo.ToTitleCase(value);
         }
 
+        /// <summary>The text with its first letter upper case (in the current culture); null or empty stays as it is.</summary>
+        public static string Capitalize(this string value)
+        {
+            if (string.IsNullOrEmpty(value)) return value;
+            return char.ToUpper(value[0], System.Globalization.CultureInfo.CurrentCulture) + value.Substring(1);
+        }
+
         /// <summary>The text cut to at most maxLength characters; null stays null.</summary>
         public static string Truncate(this string value, int maxLength)
         {

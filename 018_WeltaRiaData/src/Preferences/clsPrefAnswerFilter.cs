@@ -1,0 +1,11 @@
+// clsPrefAnswerFilter: missing from the first commit; written from its callers (233 PreferencesDisplay, GlobalChanges):
+// the questions (by name) whose answers a preference answer filters.
+using System.Collections.Generic;
+
+namespace ZALDETIA.CommonLibrary
+{
+    public class clsPrefAnswerFilter
+    {
+        public List<string> Questions { get; } = new List<string>();
+    }
+}
