@@ -150,7 +150,7 @@ namespace ZALDETIA.CommonLibrary
     /// <summary>
     /// Text cell that shows a short date and opens a CalendarEditingControl for editing.
     /// </summary>
-    class CalendarCell : DataGridViewTextBoxCell
+    public class CalendarCell : DataGridViewTextBoxCell
     {
         private DateTime m_dtMinDate;
         private DateTime m_dtMaxDate;

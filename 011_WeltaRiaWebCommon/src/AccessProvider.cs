@@ -320,7 +320,9 @@ namespace WeltaRia.WebCommon
         QuoteTemplate = 16,
         ServiceOrdering = 17,
         SpecifyReturns = 18,
-        SpecifyTemplates = 19
+        SpecifyTemplates = 19,
+        // Named by 009 (Form1).
+        LoadReturn = 20, Service, Template
     }
 
     public enum TwoStepCompanyMarkupTypes

@@ -134,7 +134,7 @@ namespace WeltaRia.Tracking
 
             // ParentForm supplies the icon, so this control must be hosted on a form when the
             // event fires.
-            using (FormAttributeDisplay fAttDisplay = new FormAttributeDisplay(this.ParentForm.Icon, oQuote, this.m_clsAppObject, true, m_clsAppObject.AppConfig.ShowNonVisibleAnswersInAttributeDisplay))
+            using (FormAttributeDisplay fAttDisplay = new FormAttributeDisplay(this.ParentForm.Icon, oQuote, this.m_clsAppObject, true, m_clsAppObject.AppConfig.ShowNonVisibleAnswersInAttributeDisplay, null, null, null, false, true, false))
             {
                 fAttDisplay.ShowDialog(this);
                 fAttDisplay.Close();

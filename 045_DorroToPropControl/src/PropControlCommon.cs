@@ -466,7 +466,8 @@ namespace DorroTo.PropControl
         PickList = 20,
         TextSelect = 21,
         PredefinedList = 22,
-        Item = 23
+        Item = 23,
+        ComboBox = 24
     }
     public enum PropDataType
     {

@@ -127,7 +127,9 @@ namespace ZALDETIA.IDataAccess
         PermissionDenied = 21,
         // Named by 009 (the quote lock checks of FormLISelect and FormSpecialOrderList).
         LockedByThisUser = LockedByCurrentUser, LOCKED_BY_SAME_USER = LockedByCurrentUser, LOCKED_BY_OTHER_USER = LockedByAnotherUser,
-        StagedForProcess = LockedForProcessing, LOCKED_IN_PROCESS = LockedForProcessing, LOCKED_BY_3PP = 22, LOCKED_UPDATE_PENDING = 23
+        StagedForProcess = LockedForProcessing, LOCKED_IN_PROCESS = LockedForProcessing, LOCKED_BY_3PP = 22, LOCKED_UPDATE_PENDING = 23,
+        // Named by 009 (Form1).
+        UnLocked = Unlocked, CheckedOutByMe = 24, GeneralLockFailed, ProcessingControl, ProcessingControlEngineering, ReadOnly, UserOpened
     } // End of enum LockReason
 
     /// <summary>

@@ -25,7 +25,9 @@ namespace WeltaRia
         TemplateChanges,
         SaveQuote,
         // Named by 009 (VendorRemoteHost).
-        Delete, UpdateAvailability, UpdateAutomap, UpdateTimeStamp, ReservationStatus, ApproveReservation, EditQuoteNoLoad, SaveQuoteAsTemplate, ProcessMessagesForQuote, LogOff, Refresh, MarkDirty, MarkClean
+        Delete, UpdateAvailability, UpdateAutomap, UpdateTimeStamp, ReservationStatus, ApproveReservation, EditQuoteNoLoad, SaveQuoteAsTemplate, ProcessMessagesForQuote, LogOff, Refresh, MarkDirty, MarkClean,
+        // Named by 009 (Form1).
+        ImportIntoQuote = 26, LastTouchQuote, LineAddedToQuote, POChange, ReloadQuote
     }
 
     public delegate void OnQuoteClosed(string QuoteXML);

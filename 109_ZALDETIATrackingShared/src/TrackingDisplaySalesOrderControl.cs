@@ -275,7 +275,7 @@ namespace ZALDETIA.TrackingShared
 				// With aggregate statuses on, the manufacturing status replaces the quote status
 				// only for PO_RECEIVED orders that are scheduled or partially scheduled.
 				if((m_oSalesOrder.QuoteStatus == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.PO_RECEIVED) &&
-				   (m_oSalesOrder.ManufacturingStatus == ScheduledStatus.SCHEDULED || m_oSalesOrder.ManufacturingStatus == ScheduledStatus.PARTIALLY_SCHEDULED))
+				   (m_oSalesOrder.ManufacturingStatus == ScheduledStatus.Scheduled || m_oSalesOrder.ManufacturingStatus == ScheduledStatus.PARTIALLY_SCHEDULED))
 				{
 					lblQuoteStatus.Text		= m_oSalesOrder.ManufacturingStatus.ToString();
 				}
@@ -634,7 +634,7 @@ namespace ZALDETIA.TrackingShared
 
 							// Unlock is enabled if production status is not 0 and line item lock type is unlocked
 
-							enableUnLockAndDetails = ((enableUnLockAndDetails) && (li.ProductionStatus != 0) && (li.LockType == ZALDETIA.CommonLibrary.LineItemLockType.UNLOCKED) && m_bUnLockLI);
+							enableUnLockAndDetails = ((enableUnLockAndDetails) && (li.ProductionStatus != 0) && (li.LockType == ZALDETIA.CommonLibrary.LineItemLockType.NotLocked) && m_bUnLockLI);
 						} //eof not null line item
 						else // this should never execute since  line item in selections always have to be non-null
 						{

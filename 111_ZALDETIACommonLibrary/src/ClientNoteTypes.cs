@@ -6,5 +6,7 @@ namespace ZALDETIA.CommonLibrary
         Changes = 0,
         Reference = 1,
         Normal = Changes,
+        // Named by 009 (Form1).
+        Display = 2, Warning
     }
 }

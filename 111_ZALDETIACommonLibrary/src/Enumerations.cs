@@ -234,7 +234,11 @@ namespace ZALDETIA.CommonLibrary
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         ProceedIfNotOrdered = 29, ServiceSubmission,
         HOLD_AND_SERVICE_ONLY = 31,
-        Immediate = 32
+        Immediate = 32,
+        // Named by 009 (WeltaRia.ClientApplication).
+        NagtoCorrect = 68,
+        // Named by 009 (Form1).
+        GenericLocator = 69, InventoryOnly
     }
 
     public enum TransactionStatuses
@@ -276,7 +280,9 @@ namespace ZALDETIA.CommonLibrary
         Assessment = 12,
         Service = 13,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        Desktop_Suite = 14, Desktop_Suite_Simplified, Desktop_Suite_Touchscreen
+        Desktop_Suite = 14, Desktop_Suite_Simplified, Desktop_Suite_Touchscreen,
+        // Named by 009 (WeltaRia.ClientApplication).
+        SiteMeasurement = 32
     }
 
     /// <summary>
@@ -353,7 +359,11 @@ namespace ZALDETIA.CommonLibrary
         // Named by 123 (BaseQuoteHeader).
         AlwaysThreeStep_QuoteHeader = 18,
         // Named by 009 (WeltaRia.ClientApplication).
-        REMOTE_ON_SITE = 19
+        REMOTE_ON_SITE = 19,
+        // Named by 233 (PreferencesDisplay).
+        User = 20,
+        // Named by 009 (Form1).
+        SalesPerson = 21, Service
     }
 
     public enum UserInfoTabEnum
@@ -414,7 +424,9 @@ namespace ZALDETIA.CommonLibrary
         SecondarySession = 16,
         SubsessionMulling = 32,
         GlobalChangesWorkflow = GlobalChange,
-        ConfiguratorUIChangeWorkflow = 64
+        ConfiguratorUIChangeWorkflow = 64,
+        // Named by 009 (WeltaRia.ClientApplication).
+        Assessments = 128, LineItem = 256
     }
 
     public enum WPFTextAlignment

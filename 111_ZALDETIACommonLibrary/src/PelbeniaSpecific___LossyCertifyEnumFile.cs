@@ -292,7 +292,9 @@ namespace ZALDETIA.CommonLibrary
 	    TouchTimes = 13,
 	    UpdatePk = 14,
 		// Named by 009 (WeltaRia.ClientApplication).
-		ServiceOrder = 15
+		ServiceOrder = 15,
+		// Named by 009 (Form1).
+		WorkFlow = Workflow, ResourceScheduling = 16, Workflow
 	}
 
 	public enum LimitedActionsStatusLevel
@@ -331,7 +333,9 @@ namespace ZALDETIA.CommonLibrary
 		CopyAndEditLine = 11,
 		GlobalPriceChange = GlobalPricingChange,
 		PricingPreferenceChange = ChangePricingPreferences,
-		QuoteHeaderFieldChanged = QuoteHeaderFieldChange
+		QuoteHeaderFieldChanged = QuoteHeaderFieldChange,
+		// Named by 009 (Form1).
+		AddLineItem = NewLine, Copy = CopyLine, Delete = DeleteLine, ModifyLineItem = EditLine, Configure = 12, DeleteMove, GlobalChange, LineMasterLabourChange, ProductConfigurator
 	}
 
 	public enum LineItemControlDictionaryTypes
@@ -348,7 +352,9 @@ namespace ZALDETIA.CommonLibrary
 		SkuMasterView = 3,
 	    // Members the business logic names (appended).
 	    CommonView = 4,
-	    FullView = 5
+	    FullView = 5,
+		// Named by 009 (Form1).
+		PrimDraw = 6
 	}
 
 	public enum LineItemDisplayColumns
@@ -405,7 +411,9 @@ namespace ZALDETIA.CommonLibrary
 		LineItem,
 		InvalidData,
 		SetupCharge,
-		LineItemMasterNoumenon = 4
+		LineItemMasterNoumenon = 4,
+		// Named by 009 (WeltaRia.ClientApplication).
+		ChildLineNumber = 10, Normal = 11
 	}
 
 	public enum LineItemLockType
@@ -416,7 +424,6 @@ namespace ZALDETIA.CommonLibrary
 	    // Members the business logic names (appended).
 	    ieLockedAfterReceive = 3,
 	    // Named by 109 (TrackingShared's sales order display).
-	    UNLOCKED = NotLocked,
 	    LOCKED = 4,
 		// Named by 009 (WeltaRia.ClientApplication).
 		LockedFromFlatFee = 5
@@ -488,7 +495,9 @@ namespace ZALDETIA.CommonLibrary
 		Cancel,
 		CopyAndImport,
 		Import,
-		Open
+		Open,
+		// Named by 009 (Form1).
+		Abort = 4, OpenLocal, OpenLocalReadOnly
 	}
 
 	/// <summary>
@@ -622,7 +631,9 @@ namespace ZALDETIA.CommonLibrary
 		/// <summary>
 		/// User canNOT proceed
 		/// </summary>
-		HardStop
+		HardStop,
+		// Named by 009 (WeltaRia.ClientApplication).
+		Error = 4
 	}
 
 	public enum MissingPKPrompts
@@ -634,7 +645,9 @@ namespace ZALDETIA.CommonLibrary
 		Normal,
 		WhenExternalUser,
 		Download = DownloadPK,
-		Open = OpenQuote
+		Open = OpenQuote,
+		// Named by 009 (Form1).
+		AlwaysPrompt = 6, DownloadLatest, DownloadMissing, IgnoreMissingPK
 	}
 
 	public enum MultilevelBomLevelTypes
@@ -1042,7 +1055,9 @@ namespace ZALDETIA.CommonLibrary
 	{
 		NoUI,
 		All,
-		ErrorsOnly
+		ErrorsOnly,
+		// Named by 009 (Form1).
+		DoNotDisplay = NoUI, Automatic = 3, DisplayWithSuccess, Save
 	}
 
 	/// <summary>
@@ -1379,7 +1394,9 @@ namespace ZALDETIA.CommonLibrary
 		UnSupported = 6,
 		InternalTest = InternalTesting,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
-		TestPK = 7
+		TestPK = 7,
+		// Named by 009 (WeltaRia.ClientApplication).
+		Release = 17, Test = TestPK
 	}
 
 	/// <summary>
@@ -1466,7 +1483,9 @@ namespace ZALDETIA.CommonLibrary
 		Custom,
 		Territory,
 		// Named by 233 (PreferencesDisplay).
-		ParentQuote, ChildQuote, Product
+		ParentQuote, ChildQuote, Product, QuotePricing, DefaultPricing,
+		// Named by 009 (Form1).
+		User_Preferences = User
 	}
 
 	public enum PriceModOverrideType
@@ -1587,7 +1606,9 @@ namespace ZALDETIA.CommonLibrary
 		Nothing = None,
 		NoAction = None,
 		OrderQuote = Order,
-		ConvertToOrder = 2
+		ConvertToOrder = 2,
+		// Named by 009 (Form1).
+		NONE = None, ORDER_QUOTE = OrderQuote, OrderInBackground = 3
 	}
 
 	public enum QueueSaveType
@@ -1598,7 +1619,9 @@ namespace ZALDETIA.CommonLibrary
 	    // Members the business logic names (appended).
 	    MirrorSaveInBackground = 3,
 	    Off = 4,
-	    SaveInBackground = 5
+	    SaveInBackground = 5,
+		// Named by 009 (Form1).
+		BackgroundSave = SaveInBackground, AskUserBeforeSaving = Prompt, AlwaysSaveToServer = 6, SaveToServerImmediate
 	}
 
 	/// <summary>
@@ -1608,7 +1631,9 @@ namespace ZALDETIA.CommonLibrary
 	{
 		Save,
 		Order,
-		ProcessOrder = Order
+		ProcessOrder = Order,
+		// Named by 009 (Form1).
+		AfterSave = 2
 	}
 
 	/// <summary>
@@ -1667,7 +1692,9 @@ namespace ZALDETIA.CommonLibrary
 		View,
 	    // Members the business logic names (appended).
 	    SharePoint = 5,
-	    UI = 6
+	    UI = 6,
+		// Named by 009 (WeltaRia.ClientApplication).
+		AssessmentPdf = 15
 	}
 
 	public enum QuoteAttachmentType
@@ -1678,7 +1705,11 @@ namespace ZALDETIA.CommonLibrary
 		Drawing,
 		ViewSourcePhoto,
 	    // Members the business logic names (appended).
-	    None = 5
+	    None = 5,
+		// Named by 009 (WeltaRia.ClientApplication).
+		Canvas = 12, Jpeg = 13, SignedDocument = 14,
+		// Named by 009 (Form1).
+		TouchQuoteSignedDocument = 15
 	}
 
 	public enum QuoteConstructionSubType
@@ -1738,7 +1769,9 @@ namespace ZALDETIA.CommonLibrary
 		ClientTaxCode,
 		Instructions = 2,
 		// Named by 123 (BaseQuoteHeader).
-		Generic = 3, QuoteHeader, Tax
+		Generic = 3, QuoteHeader, Tax,
+		// Named by 009 (Form1).
+		HeaderTaxes = 6
 	}
 
 	public enum QuoteNoteControlLocation
@@ -1765,7 +1798,9 @@ namespace ZALDETIA.CommonLibrary
 	public enum QuoteSaveContext
 	{
 		Direct,
-		Programmatic
+		Programmatic,
+		// Named by 009 (Form1).
+		AutoSave = Programmatic + 1, Certify, FromClientToolBar, FromSend, Interactive, Locked, Manual, Modification, NoContext, Normal, Return, Save, StandardSave, eNone
 	}
 
 	public enum QuoteSearchFilterTabs
@@ -1811,7 +1846,9 @@ namespace ZALDETIA.CommonLibrary
 		Quote,
 	    // Members the business logic names (appended).
 	    LineItem = 20,
-	    Required = 21
+	    Required = 21,
+		// Named by 009 (Form1).
+		Contacts = 22, LineItemMasters, NavigationBar
 	}
 
 	public enum QuoteTaskPriorities
@@ -2007,7 +2044,9 @@ namespace ZALDETIA.CommonLibrary
 		Order = 1,
 		Certify = 2,
 		Save = 4,
-		CleanQuote = 8
+		CleanQuote = 8,
+		// Named by 009 (Form1).
+		CertifyQuote = Certify, AfterSave = 16
 	}
 
 	public enum ReportQuoteNum
@@ -2018,7 +2057,9 @@ namespace ZALDETIA.CommonLibrary
 		OneQuote = SingleQuote,
 		MultipleQuotes = MultiQuote,
 		CURRENT_QUOTE = 3,
-		ALL_QUOTES = 4
+		ALL_QUOTES = 4,
+		// Named by 009 (Form1).
+		Single = SingleQuote
 	}
 
 	public enum RequiredDataFieldName

@@ -39,6 +39,8 @@ namespace ZALDETIA.CommonLibrary
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         ServiceContext = 29,
         // Named by 078 (CenterpointQuoteControls).
-        EZOrder = 30
+        EZOrder = 30,
+        // Named by 009 (WeltaRia.ClientApplication).
+        BrandsPopUpAndSizing = 63
     }
 }

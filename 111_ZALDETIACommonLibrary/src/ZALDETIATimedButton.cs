@@ -11,6 +11,8 @@ namespace ZALDETIA.CommonLibrary
         No,
         OK,
         Cancel,
-        None
+        None,
+        // Named by 009 (Form1).
+        NoButton = None
     }
 }

@@ -322,7 +322,9 @@ namespace ZALDETIA.AutoloaderLib
 		TouchQuoteForWindows = 2,
 		// Names the main program uses for the values above.
 		NotSpecified = Unspecified,
-		TouchQuote = TouchQuoteForWindows
+		TouchQuote = TouchQuoteForWindows,
+		// Named by 009 (WeltaRia.ClientApplication).
+		Paradigm = 8
 	}
 
 	public enum IPCStatus

@@ -5,5 +5,7 @@ namespace WeltaRia
     /// </summary>
     public enum AssessmentModes { No, New, NewFromCopy, Edit,
         // The configurator call names these too: a line with an assessment and no configuration yet, and a check of an assessment.
-        PreConfigure, VERIFY_ASSESSMENT }
+        PreConfigure, VERIFY_ASSESSMENT,
+        // Named by 009 (WeltaRia.ClientApplication).
+        DynamicDimensions = 7, MulledUnit = 8, StaticDimensions = 9, Y = 10 }
 }

@@ -1084,7 +1084,10 @@ namespace WeltaRia
         TypeAnswerText = 52,
         editablemenu = 53,
         multichoicemenu = 54,
-        Note = 55
+        Note = 55,
+        MultiColumnCombo = 56,
+        enumNumeric = MultiChoiceNumeric,
+        enumText = MultiChoiceText
     }
 
     public enum QuickCodeTypes

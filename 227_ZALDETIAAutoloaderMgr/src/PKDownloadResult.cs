@@ -34,6 +34,8 @@ namespace ZALDETIA.AutoloaderMgr
         /// <summary>
         /// File already exists
         /// </summary>
-        PKAlreadyExist
+        PKAlreadyExist,
+        // Named by 009 (Form1).
+        Failure = Fail, Error = 7, Fatal, MissingRequiredBrandFiles, VersionNotFound
     }                                
 }

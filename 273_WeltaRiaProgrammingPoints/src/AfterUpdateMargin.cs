@@ -25,7 +25,9 @@ namespace WeltaRia.ProgrammingPoints
         // Named by 123 baseMainControl (the same numbers in BeforeUpdateMarginParametersTypes).
         OnMarkupTypeChange = 12, RunningUpdatePK = 13,
         // Named by 009 (WeltaRia.ClientApplication).
-        CopyLineItemMaster = 14, CopyLineItem = 15, NEWITEM = 16
+        CopyLineItemMaster = 14, CopyLineItem = 15, NEWITEM = 16,
+        // Named by 009 (WeltaRia.ClientApplication).
+        TouchQuoteAddQuantity = 34
     }
 
     public class AfterUpdateMarginParameters : BaseLineItemProgrammingPointParams

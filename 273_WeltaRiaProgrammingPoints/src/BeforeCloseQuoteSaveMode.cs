@@ -9,6 +9,8 @@ namespace WeltaRia.ProgrammingPoints
         DoNotSave,
         ContinueSave,
         ContinueSaveWithoutPrompt,
-        SendQuote
+        SendQuote,
+        // Named by 009 (Form1).
+        Cancel = CancelClose, Discard = DoNotSave, Save = ContinueSave
     }
 }

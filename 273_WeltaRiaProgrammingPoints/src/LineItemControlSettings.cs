@@ -17,7 +17,9 @@ namespace WeltaRia.ProgrammingPoints
         {
             Primary = 0,
             ViewTemplateQuote = 1,
-            AssessmentGrid = 2
+            AssessmentGrid = 2,
+            // Named by 009 (WeltaRia.ClientApplication).
+            AssessmentGridWPF = 6
         }
 
         public LineItemControlSettings(clsApplicationObject appObject, clsQuotation quote)

@@ -18,6 +18,10 @@ namespace WeltaRia.ProgrammingPoints
         fromOrderFlow = 9,
 		Configurator = 10,
         // Named by 009 (Form1).
-        AlwaysWhenLoadingQuote = 11, Booking, DuringPrint, General, POWindow, Price, UpdatePKCopyOperation, UpdateQuoteIfNeeded
+        AlwaysWhenLoadingQuote = 11, Booking, DuringPrint, General, POWindow, Price, UpdatePKCopyOperation, UpdateQuoteIfNeeded,
+        // Named by 009 (WeltaRia.ClientApplication).
+        OrderPending,
+        // Named by 009 (WeltaRia.ClientApplication).
+        Both = 32
     }
 }

@@ -10,6 +10,8 @@ namespace ZALDETIA.CommonLibrary
         public int BrandID { get; set; }
         public string BackendName { get; set; }
         public string GroupName { get; set; }
+        /// <summary>The nomenclature the group belongs to; 0 for none.</summary>
+        public int NomenclatureID { get; set; }
         /// <summary>The security permission a user needs to see the group; empty for every user.</summary>
         public string Security { get; set; }
         public clsPrefHeaderList Headers { get; } = new clsPrefHeaderList();

@@ -16,6 +16,8 @@ namespace ZALDETIA.CommonLibrary
         public System.Drawing.Color Color { get; set; } = System.Drawing.Color.White;
         public string DefaultAnswer { get; set; } = string.Empty;
         public bool Visible { get; set; } = true;
+        // The question that picks a nomenclature group's brand.
+        public bool IsNomenclatureBrandQuestion { get; set; }
 
         public void AddAnswer(clsPrefAnswer answer) => Answers.Add(answer);
     }

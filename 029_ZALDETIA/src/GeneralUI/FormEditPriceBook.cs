@@ -60,8 +60,9 @@ namespace ZALDETIA.GeneralUI
         /// </summary>
         private static void ShowDate(DateTimePicker Picker, DateTime Value)
         {
+            // Value first: setting it ticks the box.
+            Picker.Value = Value != DateTime.MinValue ? Value : DateTime.Today;
             Picker.Checked = Value != DateTime.MinValue;
-            Picker.Value = Picker.Checked ? Value : DateTime.Today;
         }
 
         private static DateTime ReadDate(DateTimePicker Picker)

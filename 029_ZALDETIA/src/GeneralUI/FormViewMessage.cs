@@ -89,14 +89,18 @@ namespace ZALDETIA.GeneralUI
         {
             OKOnly,
             ContinueAndCancel,  
-            CancelOnly
+            CancelOnly,
+            // Named by 009 (WeltaRia.ClientApplication).
+            OK = OKOnly, OKCancel = ContinueAndCancel
         }
 
         public enum FVMIcons
         {
             Information,
             Warning,
-            Error
+            Error,
+            // Named by 009 (WeltaRia.ClientApplication).
+            Exclamation = Warning, None
         }
 
         //allows the buttons to be hidden

@@ -48,7 +48,9 @@ namespace ZALDETIA.CommonLibrary.Brands
         ALL_ASSOCIATED_BRANDS = 20,
         ADMIN_FILTERED_BRANDS = 21,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        Configure = 22
+        Configure = 22,
+        // Named by 009 (Form1).
+        OutdoorBrandFilterByPackageRule = 23, OutdoorColorFilterByPackageRule
     }
 
     /// <summary>

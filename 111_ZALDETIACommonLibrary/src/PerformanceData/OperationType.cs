@@ -138,6 +138,10 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
         // Named by 123 (BaseQuoteHeader).
         EffectiveDateOverrideSwitch = 10055,
                 // Named by 009 (WeltaRia.ClientApplication).
-                CopyLineItemWithSetupCharge = 10056
+                CopyLineItemWithSetupCharge = 10056,
+                // Named by 009 (WeltaRia.ClientApplication).
+                AssessmentsRequestingAdditionalConfigurations = 10164,
+                // Named by 009 (Form1).
+                APReportOption = 10165, Copy, NewQuote, OpenQuote, Order, ServiceChargesReset
 	}
 }

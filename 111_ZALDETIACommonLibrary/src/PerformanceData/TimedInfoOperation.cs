@@ -105,6 +105,10 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 		Save = QuoteSave,
 		OrderConfigsInQuote = 10065,
 		// Named by 009 (WeltaRia.ClientApplication).
-		CopyLineItemMaster = 10066
+		CopyLineItemMaster = 10066,
+		// Named by 009 (Form1).
+		SaveQuote = QuoteSave, ApplicationCloseTime = 10067, CPEntireLogin, CopyQuote, CopyTime, FaxReport, ImportQuote, Order, ParadigmConnectToRemoteDatabase, TimeBetweenLoginCompletionAndMainScreen,
+		// Named by 009 (WeltaRia.ClientApplication).
+		Copy = 10175
 	}
 }

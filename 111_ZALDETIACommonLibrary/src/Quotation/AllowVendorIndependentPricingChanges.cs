@@ -15,6 +15,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Members the business logic names (appended).
         NoDependentVendorPricing = 6,
         // Named by 009 (WeltaRia.ClientApplication).
-        Standard = 7
+        Standard = 7,
+        // Named by 009 (Form1).
+        CompanyPreferenceDriven = 8, EnterPricing, ShowAll, Yes_AllowManufacturerToChangeAllVendorPrices
     }
 }

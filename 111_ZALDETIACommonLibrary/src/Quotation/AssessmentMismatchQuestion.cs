@@ -39,7 +39,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
             // Members the business logic names (appended).
             AssessmentLineAssociationMismatch = 4,
             AssessmentLineConfigurationMismatch = 5,
-            AssessmentLineDimensionMismatch = 6
+            AssessmentLineDimensionMismatch = 6,
+            // Named by 009 (WeltaRia.ClientApplication).
+            DifferentAnswer = 14, Failed = 15, NotFound = 16
         }
 
         /// <summary>

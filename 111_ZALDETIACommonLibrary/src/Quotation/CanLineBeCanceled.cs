@@ -12,6 +12,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		AlreadyDeleted,
 		CannotBeUnCanceled,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
-		CanBeUncanceled = 5
+		CanBeUncanceled = 5,
+		// Named by 009 (WeltaRia.ClientApplication).
+		Canceled = 12, CanceledByUnit = 13, IsVendorPO = 14, Uncanceled = 15
 	}
 }

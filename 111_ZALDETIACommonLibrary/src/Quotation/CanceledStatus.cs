@@ -17,6 +17,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 123 (BaseQuoteHeader).
 		Deleted = 2,
 		// Named by 009 (WeltaRia.ClientApplication).
-		Uncanceled = False
+		Uncanceled = False,
+		// Named by 009 (Form1).
+		Enabled = 3, QuotedNoActionTaken
 	}
 }

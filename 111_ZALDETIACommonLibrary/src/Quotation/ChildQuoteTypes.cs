@@ -28,6 +28,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	    ShippingRevision = 18,
         // Named by 123 (BaseQuoteHeader).
         CloseCoupling = 19,
-        Pad = 20
+        Pad = 20,
+		// Named by 009 (Form1).
+		eReturn = Return, none = None, Base = 21, Change, ChangeOrder, Complaint, ContractTemplate, LinearProduct, Normal, Parent, PrimaryQuote, PurchaseOrder, Reorder, Service, Source, StdQuote
 	}
 }

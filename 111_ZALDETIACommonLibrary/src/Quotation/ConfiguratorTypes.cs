@@ -142,6 +142,12 @@ namespace ZALDETIA.CommonLibrary
         // Named by 123 (BaseQuoteHeader).
         Inventory = 223, Orders = 224,
         // Named by 009 (WeltaRia.ClientApplication).
-        WinDoor = WindowAndDoor, Manual = ManualLineType, Accessory = ACCESSORY, Cabinets = Cabinetry, CancellationFee = CancelFee, Misc = 225, AccessoryFrenchDoor = 226, Stone = 227
+        WinDoor = WindowAndDoor, Manual = ManualLineType, Accessory = ACCESSORY, Cabinets = Cabinetry, CancellationFee = CancelFee, Misc = 225, AccessoryFrenchDoor = 226, Stone = 227,
+        // Named by 009 (WeltaRia.ClientApplication).
+        Nonspecific = 427,
+        // Named by 026 (Tracking: the lines whose attributes it shows).
+        AdvancedConfigurator = 428,
+        // Named by 009 (Form1).
+        UNKNOWN = Unknown, ConfiguratorType_Manual = Manual, All = 429, Any, BMH, Dealer, Invalid, ParadigmPlus, PriceConfigurator, Quail, RunReturnMaintenance, RunServiceMaintenance, eReportViewer, eStandardConfigurator
     }
 }

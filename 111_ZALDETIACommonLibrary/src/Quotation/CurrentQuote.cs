@@ -21,6 +21,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	{
 		Empty,
 		New,
-		Edit
+		Edit,
+		// Named by 009 (Form1).
+		NewQuote = New, FROMLIB = Edit + 1, MyCopy, NoQuote, None, NotFound, Opening, Unknown
 	}
 }

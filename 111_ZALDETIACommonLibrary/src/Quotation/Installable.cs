@@ -23,6 +23,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		SellInstall = 12,
 		ServiceAppointment = 13,
 		// Named by 123 (BaseQuoteHeader).
-		Install = 14
+		Install = 14,
+		// Named by 009 (Form1).
+		AsCredit = 15, SeparatePrice, SubItem
 	}
 }

@@ -22,6 +22,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Clean_ClientAndServer = 9,
 		Clean_ClientOnly = 10,
 		// Named by 009 (WeltaRia.ClientApplication).
-		DirtyQuote = UploadToServer
+		DirtyQuote = UploadToServer,
+		// Named by 009 (Form1).
+		QuoteClean = Clean, QuoteNotDirty = Clean, Clear = 11, CreateNew, DB_UNCLEANED, Quote, QuoteHeaderChangedOnServer, Updated, downloadNeeded, uploadNeeded,
+		// Named by 009 (WeltaRia.ClientApplication).
+		CacheQuoteFailed = 42, NotDirty = None
 	} 
 }

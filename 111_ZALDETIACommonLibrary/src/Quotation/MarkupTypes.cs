@@ -31,6 +31,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 078 (CenterpointQuoteControls).
         NoContactPreference = 17,
         // Named by 123 (BaseQuoteHeader).
-        Multiplier = 18, PriceMatrix = 19
+        Multiplier = 18, PriceMatrix = 19,
+		// Named by 233 (QuotePrefs, PreferencesDisplay).
+		Amount = 20, Percent = 21, Difference = 22, ErrorUnknown = 23, LineItemMargin = 24,
+		// Named by 009 (Form1).
+		Forward = 25
 	}
 }

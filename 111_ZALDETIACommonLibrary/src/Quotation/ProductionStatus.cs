@@ -7,6 +7,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Produced,
 		Unlocked = None,
 		Locked = InProduction,
-		Dupontized = Produced + 1
+		Dupontized = Produced + 1,
+		// Named by 026 (Tracking: unlocking a line sends it back to materials planning).
+		SCHEDULED,
+		MATERIALSPLANNING,
+		// Named by 009 (Form1).
+		NA = 6, Released, ResearchRequired
 	}
 }

@@ -159,6 +159,12 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 123 (BaseQuoteHeader).
 		AccessKeyCreated = 203, ApprovalCreated, CommitRequest, Copy, Created, CreatedViaParadigm, Credit_Hold, CustomerWaiting, DealerApproved, DealerWaiting, ExternalDealerWaiting, ExternalPreview, ExternalQuote, FInv, Imported_ZALDETIACenterPoint_Net, Imported_ZALDETIACenterPoint_Net_Accepted, OnLinePreView, OnLinePreViewCreation, OrderedSumbitted, OrderedUnsubmitted, Orphaned, PossibleChanges, Purged, ReOrder, ReadyForReview, ResendQuote, Uncertified, Voided, VoidedStruckOff,
         // Named by 009 (WeltaRia.ClientApplication).
-        QuoteOrdered = quoteOrdered
+        QuoteOrdered = quoteOrdered,
+        // Named by 009 (Form1).
+        CERTIFIED = Certified, HELD_ORDER = OrderHeld, OrderHold = OrderHeld, NEW_QUOTE = NewQuote, OPEN = Open, QUOTE_TEMPLATE = QuoteTemplate, SPECIAL_ORDER = SpecialOrder, SavedToServer = SaveToServer, OrderUnsubmitted = OrderedUnsubmitted, qsArchived = Archived, qsCanceled = Canceled, qsCertified = Certified, qsContract = Contract, qsContracted = Contracted, qsInvoiced = Invoiced, qsOrderHeld = OrderHeld, qsOrderPending = PendingOrder, qsOrderSubmitted = OrderSubmitted, qsOrdered = Ordered, qsPendingPO = POPending, qsQuote = Quote, qsReOrder = ReOrder, qsRejected = Rejected, qsShipped = Shipped, AsObtained = VoidedStruckOff + 1, AutoQuote, ChangeOrder, ChangedInPostconfiguration, CheckedOut, Contracting, ENG_PENDING, Live, NewUnordered, OrderDeleted, Packaged, PendingEngineeringApproval, PendingPriced, Priced, QuoteInEdit, QuoteQueuedForOrder, Source, SpecialOrderEngineerFinalApproval, SubmittedForOrder, qsDraft, qsOrderApproval, qsOrderDraft, qsPOStarted, qsPartialShipped,
+        // Named by 009 (WeltaRia.ClientApplication).
+        IsTemplate = 521,
+        // Named by 009 (Form1): a status of its own beside PendingOrder (Form1.24 switches on both).
+        pendingOrder
 	}
 }

@@ -8,6 +8,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Complete,
 		Verified = Complete,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
-		Unverified = 4
+		Unverified = 4,
+		// Named by 009 (Form1).
+		VVACTION_NONE = 5
 	}
 }

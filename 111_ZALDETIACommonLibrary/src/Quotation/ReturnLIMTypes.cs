@@ -17,6 +17,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         NoReturnLIM = None,
         CreditLine = 6,
         // Named by 009 (WeltaRia.ClientApplication).
-        NotReturn = None, ReturnAll = 7
+        NotReturn = None, ReturnAll = 7,
+        // Named by 009 (Form1).
+        AddedForReturn = 8, ExistingLIMReferencedForReturn
     }
 }

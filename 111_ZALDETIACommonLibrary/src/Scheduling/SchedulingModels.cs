@@ -190,7 +190,6 @@ namespace ZALDETIA.CommonLibrary.Scheduling
         WOStart = 11,
         Released = 12,
         // Named by 109 (TrackingShared's sales order display).
-        SCHEDULED = Scheduled,
         PARTIALLY_SCHEDULED = 13,
         // Named by 009 (WeltaRia.ClientApplication).
         Cancelled = Canceled

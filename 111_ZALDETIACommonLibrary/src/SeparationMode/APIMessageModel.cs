@@ -100,6 +100,8 @@ namespace ZALDETIA.CommonLibrary.SeparationMode
         Separated = 3,
         CalnoVio = 4,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        Remote = 5
+        Remote = 5,
+        // Named by 009 (Form1).
+        CalnoVioes = CalnoVio
     }
 }

@@ -348,7 +348,9 @@ namespace WeltaRia
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         Option = 16,
         // 154's name for the soft level (3, what LimitationForUpdatePK.DetermineLevels counts as soft).
-        SoftLimitation = SoftWarning
+        SoftLimitation = SoftWarning,
+        // Named by 009 (WeltaRia.ClientApplication).
+        Warning = SoftWarning
     }
 
     public enum LimitationSources

@@ -3,7 +3,9 @@ using System.Windows.Forms;
 
 namespace WeltaRia
 {
-    public enum QuoteTabPageModes { UNINITIALIZED, NEW_QUOTE, OPEN_QUOTE }
+    public enum QuoteTabPageModes { UNINITIALIZED, NEW_QUOTE, OPEN_QUOTE,
+        // Named by 009 (WeltaRia.ClientApplication).
+        Used, InDownload, Downloaded, OldVersionAdjustment }
 
     /// <summary>
     /// Tab page holding one visible front control and one hidden back control, which can be

@@ -26,6 +26,8 @@ namespace ZALDETIA.Reporting {
         None = 0,
         AddSignature = 1,
         Email = 2,
-        EmailSignature = 3
+        EmailSignature = 3,
+        // Named by 009 (WeltaRia.ClientApplication).
+        CloseWasPressed = 8, guiElectronicFormsCapture = 9, guiShowPrintPreview = 10
     }
 }

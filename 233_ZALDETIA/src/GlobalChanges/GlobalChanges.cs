@@ -6,6 +6,7 @@ using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Preferences;
 using DorroTo.PropControl;
+using QuestionTypes = WeltaRia.QuestionTypes;
 
 namespace ZALDETIA.GlobalChanges
 {

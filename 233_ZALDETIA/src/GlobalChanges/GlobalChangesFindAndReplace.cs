@@ -8,6 +8,7 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.ApplicationObject;
 
 using PrefsGlobalChangesResources;
+using QuestionTypes = WeltaRia.QuestionTypes;
 
 namespace ZALDETIA.GlobalChanges
 {

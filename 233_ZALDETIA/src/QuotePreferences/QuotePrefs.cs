@@ -95,8 +95,8 @@ namespace ZALDETIA.QuotePreferences
             float MinPct = float.MinValue;
             float MaxPct = float.MinValue;
             // With no quote, Guid.Empty is passed in place of a two-step company.
-            PricingShared.CheckMarginAmtRange(clientID, (Quote != null) ? Quote.TwoStepCompanyID : Guid.Empty, float.MinValue, ref MinAmt, ref MaxAmt, m_oLDA);
-            PricingShared.CheckMarginPctRange(clientID, (Quote != null) ? Quote.TwoStepCompanyID : Guid.Empty, float.MinValue, ref MinPct, ref MaxPct, m_oLDA);
+            PricingShared.CheckMarginAmtRange(clientID, (Quote != null) ? Quote.TwoStepCompanyID : Guid.Empty, float.MinValue, out MinAmt, out MaxAmt, m_oLDA);
+            PricingShared.CheckMarginPctRange(clientID, (Quote != null) ? Quote.TwoStepCompanyID : Guid.Empty, float.MinValue, out MinPct, out MaxPct, m_oLDA);
 
             ctlPreferences.SetMargins(MinAmt, MaxAmt, MinPct, MaxPct);
 

@@ -81,7 +81,7 @@ namespace ZALDETIA.Contacts
         public bool PreferencesVisible { get; set; }
 
         public Control BillingControl { get { return m_oBilling; } }
-        public Control JobInfoControl { get { return m_oJobInfo; } }
+        public ContactFieldsPanel JobInfoControl { get { return m_oJobInfo; } }
         public ShippingAddressPanel ShippingControl { get { return m_oShipping; } }
 
         public bool GeneralVisible { get { return Shown(m_tabGeneral); } set { Show(m_tabGeneral, value, 0); } }
@@ -147,6 +147,15 @@ namespace ZALDETIA.Contacts
         public bool HasCommentData()
         {
             return !string.IsNullOrEmpty(m_txtComment.Text.Trim());
+        }
+
+        // Shows a contact in one panel; without reportChanges the field edits it makes are not reported (nor mark the quote dirty).
+        internal void ShowInPanel(ContactFieldsPanel panel, ClientsStruct contact, bool reportChanges)
+        {
+            bool loading = m_bLoading;
+            m_bLoading = loading || !reportChanges;
+            panel.Show(contact);
+            m_bLoading = loading;
         }
 
         internal void FieldChanged(string FieldName, string NewValue)
@@ -227,6 +236,20 @@ namespace ZALDETIA.Contacts
                 box.ReadOnly = readOnly;
         }
 
+        // 078's quote header after its setup: the fields are editable unless the contacts control is read-only.
+        public void EvaluateFieldsEnabled()
+        {
+            SetReadOnly(m_oOwner.ReadOnly);
+        }
+
+        // Writes the panel's fields into the given contact (078: the project owner's job info), made if there is none.
+        public void SaveData(ref ClientsStruct contact)
+        {
+            if (contact == null)
+                contact = new ClientsStruct();
+            Store(contact);
+        }
+
         internal void Show(ClientsStruct contact)
         {
             foreach (KeyValuePair<string, TextBox> pair in m_oBoxes)
@@ -243,8 +266,11 @@ namespace ZALDETIA.Contacts
     /// <summary>The shipping address fields, with the custom UI region a custom check box may sit in (none here).</summary>
     public class ShippingAddressPanel : ContactFieldsPanel
     {
+        private readonly ContactsControl m_oShippingOwner;
+
         internal ShippingAddressPanel(ContactsControl owner, string[] fields) : base(owner, fields)
         {
+            m_oShippingOwner = owner;
         }
 
         public IRegionWrapper CustomCheckBoxRegion { get; set; }
@@ -252,6 +278,18 @@ namespace ZALDETIA.Contacts
         public bool HasShippingAddress()
         {
             return HasData();
+        }
+
+        // Shows the contact's shipping address; 078 passes false, false when it fills the address from a contact it
+        // just picked (the changes are neither reported nor mark the quote dirty).
+        public void LoadData(ClientsStruct contact)
+        {
+            LoadData(contact, true, true);
+        }
+
+        public void LoadData(ClientsStruct contact, bool reportChanges, bool setDirty)
+        {
+            m_oShippingOwner.ShowInPanel(this, contact, reportChanges || setDirty);
         }
     }
 }

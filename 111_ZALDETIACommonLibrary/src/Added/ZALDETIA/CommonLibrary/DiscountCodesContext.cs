@@ -24,6 +24,10 @@ namespace ZALDETIA.CommonLibrary
         Pricing = CustomerListPrice,
         FinalBuild = Discount,
         Preferences = Discount,
-        CustomListPrice = CustomerListPrice
+        CustomListPrice = CustomerListPrice,
+        DiscountCodes = Discount,
+        CustomerListPriceCodes = CustomerListPrice,
+        // Named by 009 (Form1).
+        Line = 2
     }
 }
