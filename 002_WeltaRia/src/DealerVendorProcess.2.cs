@@ -33,7 +33,9 @@ namespace WeltaRia
 		LEADTIMEGRAB = LeadTimeQuote,
 		EDITLINECOPYACROSSQUOTE = CopyLineAcrossQuotes,
         // Named by 009 (VendorRemoteHost): the client actions a vendor host asks of the quoting client.
-        CreateNewQuote = NewQuote, Delete = 18, UpdateAvailability, UpdateAutomap, UpdateTimeStampOnly, ReservationStatus, ApproveReservation, EditQuoteNoLoad, SaveQuoteAsTemplate, LogOff, Refresh, MarkDirty, MarkClean
+        CreateNewQuote = NewQuote, Delete = 18, UpdateAvailability, UpdateAutomap, UpdateTimeStampOnly, ReservationStatus, ApproveReservation, EditQuoteNoLoad, SaveQuoteAsTemplate, LogOff, Refresh, MarkDirty, MarkClean,
+		// Named by 009 (Form1).
+		CalculateVendorQuote = 30, SaveVendorQuote
 	}
 	/// <summary>
 	/// Hooks for bringing a process to the front and for requesting a pricing-preference refresh.

@@ -21,7 +21,9 @@ namespace WeltaRia.WebCommon
         CacheManager = 9,
         B5 = 10, PAR = 11, PM3 = 12, ADT = 13, AdvancedPackage = 14, StandardPackage = 15, WHIT = 16, PKVendor = 17, VendorManager = 18,
         Calnovio = CalnoVio,
-        Centerpoint = CenterPoint
+        Centerpoint = CenterPoint,
+		// Named by 009 (Form1).
+		PriceUpdate = 19
 	}
 
     public static class ConfiguratorConstants
@@ -322,7 +324,9 @@ namespace WeltaRia.WebCommon
         SpecifyReturns = 18,
         SpecifyTemplates = 19,
         // Named by 009 (Form1).
-        LoadReturn = 20, Service, Template
+        LoadReturn = 20, Service, Template,
+        // Named by 009 (Form1).
+        ProjectSearch = 23
     }
 
     public enum TwoStepCompanyMarkupTypes

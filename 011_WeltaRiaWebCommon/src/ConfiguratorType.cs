@@ -4,6 +4,8 @@ namespace WeltaRia.WebCommon
 {
     public enum ConfiguratorType
     {
-        ParadigmPlus = 0
+        ParadigmPlus = 0,
+        // Named by 009 (Form1).
+        EPCQuoter = 1
     }
 }

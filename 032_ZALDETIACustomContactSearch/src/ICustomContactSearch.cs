@@ -50,7 +50,9 @@ namespace ZALDETIA.CustomContactSearch
         InstallAtAddChange = 11,
         InstallAtEdit = 12,
         // Named by 078 (CenterpointQuoteControls).
-        GetCustomerContacts = 13, ViewAndSelectCustomer, SearchForCustomer, AddNew, ViewAndSelectProjectOwner, SearchForProjectOwner, AddProjectOwner, customProjectOwnerInstallAtExists
+        GetCustomerContacts = 13, ViewAndSelectCustomer, SearchForCustomer, AddNew, ViewAndSelectProjectOwner, SearchForProjectOwner, AddProjectOwner, customProjectOwnerInstallAtExists,
+        // Named by 009 (Form1).
+        EditContact = 21, SearchAndAddCustomers, SearchCustomers
     }
 
     public static class CustomContactSearchHelper

@@ -181,7 +181,9 @@ namespace ZALDETIA.IDataAccess
         /// </summary>
         WebCalnoVioApiMessageQueueMessage = 503,
         // Members the business logic names (appended).
-        Installation_Charge_Groups = 504
+        Installation_Charge_Groups = 504,
+        // Named by 009 (Form1).
+        FormManageInstallationCharges = 505
     }
     #endregion
 

@@ -173,7 +173,10 @@ namespace ZALDETIA.CommonLibrary
         CustomerDealerManufacturer,
         DisplayAsTBD,
         FillWithPriceZero,
-        AlwaysTBD = 5
+        AlwaysTBD = 5,
+        Off,
+        On,
+        ToolOrderOnly
     }
 
     /// <summary>
@@ -238,7 +241,11 @@ namespace ZALDETIA.CommonLibrary
         // Named by 009 (WeltaRia.ClientApplication).
         NagtoCorrect = 68,
         // Named by 009 (Form1).
-        GenericLocator = 69, InventoryOnly
+        GenericLocator = 69, InventoryOnly,
+        BlockingError,
+        CertificationStop,
+        OrderingStop,
+        Warnings
     }
 
     public enum TransactionStatuses
@@ -282,7 +289,8 @@ namespace ZALDETIA.CommonLibrary
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         Desktop_Suite = 14, Desktop_Suite_Simplified, Desktop_Suite_Touchscreen,
         // Named by 009 (WeltaRia.ClientApplication).
-        SiteMeasurement = 32
+        SiteMeasurement = 32,
+        Requote
     }
 
     /// <summary>
@@ -402,7 +410,10 @@ namespace ZALDETIA.CommonLibrary
     {
         NotSet, // Equal to default(int)
         True,
-        False
+        False,
+        Disabled,
+        Enabled,
+        Unknown
     }
 
     /// <summary>

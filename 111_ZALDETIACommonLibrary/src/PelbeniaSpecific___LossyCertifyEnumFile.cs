@@ -354,7 +354,8 @@ namespace ZALDETIA.CommonLibrary
 	    CommonView = 4,
 	    FullView = 5,
 		// Named by 009 (Form1).
-		PrimDraw = 6
+		PrimDraw = 6,
+		Image
 	}
 
 	public enum LineItemDisplayColumns
@@ -388,7 +389,27 @@ namespace ZALDETIA.CommonLibrary
 		MfrExtPrice,
 		CtrPrice,
 		CtrExtPrice,
-		SplitterWidth = Splitter
+		SplitterWidth = Splitter,
+		CommentRoom = CtrExtPrice + 1,
+		ExtraIcons,
+		Icon,
+		Ignore,
+		ItemNote,
+		Item_Note_Checkbox,
+		LineItemControl,
+		LiteMessage,
+		LitePromotion,
+		Other,
+		Prod,
+		Spacer,
+		Quantity,
+		PricingButton,
+		SKUText,
+		Rejected,
+		ListPrice,
+		ExtendedPrice,
+		Line,
+		PKNumber
 	}
 
 	public enum LineItemDisplayGridTypes
@@ -402,7 +423,8 @@ namespace ZALDETIA.CommonLibrary
 		None,
 		Manufacturer,
 		Dealer,
-		Customer
+		Customer,
+		Unknown
 	}
 
 	public enum LineItemDisplayType
@@ -470,7 +492,9 @@ namespace ZALDETIA.CommonLibrary
 		Empty,
 		TBD,
 		Price,
-		LockPrice
+		LockPrice,
+		Calculated,
+		NotApplicable
 	}
 
 	public enum LineItemViews

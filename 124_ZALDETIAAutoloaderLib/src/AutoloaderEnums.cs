@@ -324,7 +324,9 @@ namespace ZALDETIA.AutoloaderLib
 		NotSpecified = Unspecified,
 		TouchQuote = TouchQuoteForWindows,
 		// Named by 009 (WeltaRia.ClientApplication).
-		Paradigm = 8
+		Paradigm = 8,
+		// Named by 009 (Form1).
+		Touch = TouchQuote, QuotingClient = 9
 	}
 
 	public enum IPCStatus

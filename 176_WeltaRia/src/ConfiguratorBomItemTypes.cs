@@ -5,6 +5,8 @@ namespace WeltaRia
         /// <summary>
         /// Values are fixed explicitly, so reordering the members keeps each number.
         /// </summary>
-        Assembly = 0, AssemblyInstruction = 1, Part = 2, PartInstruction = 3
+        Assembly = 0, AssemblyInstruction = 1, Part = 2, PartInstruction = 3,
+        // Named by 009 (Form1).
+        BomItemID_Assembly = Assembly, BomItemID_AssemblyInstruction = AssemblyInstruction, BomItemID_PartInstruction = PartInstruction, BomItemId_Part = Part
     }
 }

@@ -96,6 +96,25 @@ namespace ZALDETIA.ApplicationPrefs
         public int OpenQuoteLimit { get; set; }
         /// <summary>The project tree filter the user picked instead of the configuration's; 0: none.</summary>
         public int ProjectTreeFilterOverride { get; set; }
+        /// <summary>The main window's last bounds and state, and its splitters (0: not saved yet).</summary>
+        public System.Drawing.Rectangle FormMainCoordinates { get; set; }
+        public System.Windows.Forms.FormWindowState FormMainWindowState { get; set; }
+        public int ProjectControlSplitterPosition { get; set; }
+        public int ContactSplitterPosition { get; set; }
+        /// <summary>How saves and orders are queued (the first value: straight to the server).</summary>
+        public QueueSaveType SaveInBackgroundOption { get; set; }
+        public QueueSaveType OrderInBackgroundOption { get; set; }
+        /// <summary>Whether order integration runs by itself after an order, and the folder it exports to.</summary>
+        public bool AutoRunOrderIntegration { get; set; }
+        public string OrderIntegrationExportPath { get; set; } = string.Empty;
+        /// <summary>Whether logging off checks for updates.</summary>
+        public bool CheckForUpdatesOnLogoff { get; set; }
+
+        /// <summary>Keeps the project list (and the other preferences) on disk.</summary>
+        public void SaveProjects()
+        {
+            Save();
+        }
 
         /// <summary>Drops the stored project list (when projects come only from the quotes).</summary>
         public void ClearProjects()
@@ -202,6 +221,16 @@ namespace ZALDETIA.ApplicationPrefs
             w.WriteEndElement();
             w.WriteElementString("OpenQuoteLimit", OpenQuoteLimit.ToString(System.Globalization.CultureInfo.InvariantCulture));
             w.WriteElementString("ProjectTreeFilterOverride", ProjectTreeFilterOverride.ToString(System.Globalization.CultureInfo.InvariantCulture));
+            System.Drawing.Rectangle fm = FormMainCoordinates;
+            w.WriteElementString("FormMainCoordinates", string.Join(",", fm.X, fm.Y, fm.Width, fm.Height));
+            w.WriteElementString("FormMainWindowState", FormMainWindowState.ToString());
+            w.WriteElementString("ProjectControlSplitterPosition", ProjectControlSplitterPosition.ToString(System.Globalization.CultureInfo.InvariantCulture));
+            w.WriteElementString("ContactSplitterPosition", ContactSplitterPosition.ToString(System.Globalization.CultureInfo.InvariantCulture));
+            w.WriteElementString("SaveInBackgroundOption", SaveInBackgroundOption.ToString());
+            w.WriteElementString("OrderInBackgroundOption", OrderInBackgroundOption.ToString());
+            w.WriteElementString("AutoRunOrderIntegration", AutoRunOrderIntegration.ToString());
+            w.WriteElementString("OrderIntegrationExportPath", OrderIntegrationExportPath ?? string.Empty);
+            w.WriteElementString("CheckForUpdatesOnLogoff", CheckForUpdatesOnLogoff.ToString());
             w.WriteStartElement("GridPreferences");
             foreach (var user in m_oGridPreferences)
                 foreach (var row in user.Value)
@@ -280,6 +309,20 @@ namespace ZALDETIA.ApplicationPrefs
                     case "SelectedReportSettings": if (n.FirstChild != null) SelectedReportSettings.LoadSerialization(n.FirstChild); break;
                     case "OpenQuoteLimit": OpenQuoteLimit = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
                     case "ProjectTreeFilterOverride": ProjectTreeFilterOverride = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
+                    case "FormMainCoordinates":
+                        string[] fmParts = n.InnerText.Split(',');
+                        if (fmParts.Length == 4)
+                            FormMainCoordinates = new System.Drawing.Rectangle(int.Parse(fmParts[0], System.Globalization.CultureInfo.InvariantCulture), int.Parse(fmParts[1], System.Globalization.CultureInfo.InvariantCulture),
+                                int.Parse(fmParts[2], System.Globalization.CultureInfo.InvariantCulture), int.Parse(fmParts[3], System.Globalization.CultureInfo.InvariantCulture));
+                        break;
+                    case "FormMainWindowState": FormMainWindowState = (System.Windows.Forms.FormWindowState)Enum.Parse(typeof(System.Windows.Forms.FormWindowState), n.InnerText); break;
+                    case "ProjectControlSplitterPosition": ProjectControlSplitterPosition = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
+                    case "ContactSplitterPosition": ContactSplitterPosition = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
+                    case "SaveInBackgroundOption": SaveInBackgroundOption = (QueueSaveType)Enum.Parse(typeof(QueueSaveType), n.InnerText); break;
+                    case "OrderInBackgroundOption": OrderInBackgroundOption = (QueueSaveType)Enum.Parse(typeof(QueueSaveType), n.InnerText); break;
+                    case "AutoRunOrderIntegration": AutoRunOrderIntegration = bool.Parse(n.InnerText); break;
+                    case "OrderIntegrationExportPath": OrderIntegrationExportPath = n.InnerText; break;
+                    case "CheckForUpdatesOnLogoff": CheckForUpdatesOnLogoff = bool.Parse(n.InnerText); break;
                     case "GridPreferences":
                         m_oGridPreferences.Clear();
                         foreach (XmlNode row in n.ChildNodes)

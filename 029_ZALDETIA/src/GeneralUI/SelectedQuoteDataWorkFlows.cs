@@ -5,6 +5,7 @@ namespace ZALDETIA.GeneralUI {
     public enum SelectedQuoteDataWorkFlows { 
         NotSpecified,
         TemplateOptionLineItemMaster,
-        
+        // Named by 009 (Form1).
+        Read = 2
     }
 }

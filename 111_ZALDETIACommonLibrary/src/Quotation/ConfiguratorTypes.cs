@@ -148,6 +148,16 @@ namespace ZALDETIA.CommonLibrary
         // Named by 026 (Tracking: the lines whose attributes it shows).
         AdvancedConfigurator = 428,
         // Named by 009 (Form1).
-        UNKNOWN = Unknown, ConfiguratorType_Manual = Manual, All = 429, Any, BMH, Dealer, Invalid, ParadigmPlus, PriceConfigurator, Quail, RunReturnMaintenance, RunServiceMaintenance, eReportViewer, eStandardConfigurator
+        UNKNOWN = Unknown, ConfiguratorType_Manual = Manual, All = 429, Any, BMH, Dealer, Invalid, ParadigmPlus, PriceConfigurator, Quail, RunReturnMaintenance, RunServiceMaintenance, eReportViewer, eStandardConfigurator,
+        AttachmentToken,
+        CatalogItem,
+        Completion,
+        DynamicKit,
+        LabelSheet,
+        PrefinishedLine,
+        ServiceLine,
+        SettingsCalculator,
+        SubQuote,
+        Wizard
     }
 }

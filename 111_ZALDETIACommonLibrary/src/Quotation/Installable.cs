@@ -25,6 +25,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 123 (BaseQuoteHeader).
 		Install = 14,
 		// Named by 009 (Form1).
-		AsCredit = 15, SeparatePrice, SubItem
+		AsCredit = 15, SeparatePrice, SubItem,
+		Yes
 	}
 }

@@ -5,6 +5,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		LineItem,
 		SetupCharge,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
-		InventoryParts = 2, ProjectStock
+		InventoryParts = 2, ProjectStock,
+		CIMDealer
 	}
 }

@@ -35,6 +35,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 233 (QuotePrefs, PreferencesDisplay).
 		Amount = 20, Percent = 21, Difference = 22, ErrorUnknown = 23, LineItemMargin = 24,
 		// Named by 009 (Form1).
-		Forward = 25
+		Forward = 25,
+		DisplayCustomerPrice
 	}
 }

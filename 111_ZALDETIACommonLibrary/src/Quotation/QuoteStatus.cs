@@ -165,6 +165,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 009 (WeltaRia.ClientApplication).
         IsTemplate = 521,
         // Named by 009 (Form1): a status of its own beside PendingOrder (Form1.24 switches on both).
-        pendingOrder
+        pendingOrder,
+        EngineeringWait,
+        InProgress
 	}
 }

@@ -19,6 +19,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 009 (WeltaRia.ClientApplication).
         NotReturn = None, ReturnAll = 7,
         // Named by 009 (Form1).
-        AddedForReturn = 8, ExistingLIMReferencedForReturn
+        AddedForReturn = 8, ExistingLIMReferencedForReturn,
+        Yes
     }
 }

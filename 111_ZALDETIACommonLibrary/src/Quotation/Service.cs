@@ -13,7 +13,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
 		DealerService = 5,
 	    // Members the business logic names (appended).
-	    Outright = 6
+	    Outright = 6,
+		Completion
 	}
 
     /// <summary>

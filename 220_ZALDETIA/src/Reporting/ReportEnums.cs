@@ -28,6 +28,8 @@ namespace ZALDETIA.Reporting {
         Email = 2,
         EmailSignature = 3,
         // Named by 009 (WeltaRia.ClientApplication).
-        CloseWasPressed = 8, guiElectronicFormsCapture = 9, guiShowPrintPreview = 10
+        CloseWasPressed = 8, guiElectronicFormsCapture = 9, guiShowPrintPreview = 10,
+        // Named by 009 (Form1).
+        ManageSignatures = 11
     }
 }

@@ -52,7 +52,7 @@ namespace ZALDETIA.GlobalChanges
                 // several rounds of changes and merge them into affectedLineItemMasters.
                 while (hasMadeAllChanges)
                 {
-                    GlobalChangesSeries changesForm = new GlobalChangesSeries(quote, forAlternate, appObject, cs, GlobalChangesContext.CenterPoint, null, programmingPoints: programmingPoints);
+                    GlobalChangesSeries changesForm = new GlobalChangesSeries(quote, forAlternate, appObject, cs, GlobalChangesContext.CenterPoint, null, null, programmingPoints);
                     if (changesForm.ShowDialog(parentControl) == DialogResult.OK)
                     {
                         returnValue = true;
@@ -67,7 +67,7 @@ namespace ZALDETIA.GlobalChanges
                         // shown again.
                         if(affectedLineItemMasters.Count > 0)
                         {
-                            if (MessageBox.Show(ZALDETIA.PrefsGlobalChangesResources.Strings.CancelCreateAlternateMessage, ZALDETIA.PrefsGlobalChangesResources.Strings.CreateAlternateFormTitle, MessageBoxButtons.YesNo) == DialogResult.Yes)
+                            if (MessageBox.Show(PrefsGlobalChangesResources.Strings.CancelCreateAlternateMessage, PrefsGlobalChangesResources.Strings.CreateAlternateFormTitle, MessageBoxButtons.YesNo) == DialogResult.Yes)
                             {
                                 // This overwrites a true set by earlier rounds, so the after hook
                                 // sees failure even though changes were applied to the lines
@@ -209,7 +209,7 @@ namespace ZALDETIA.GlobalChanges
                     bool keepCustomerOverRide = appObject.AppConfig.AlwaysKeepOverriddenCustomerPrices;
                     // useFindOnly is always false here. Keeping overridden customer prices follows
                     // only the app configuration, not a per-run answer.
-                    using (GlobalChangesSeriesStatus status = new GlobalChangesSeriesStatus(changeOptions, quote, appObject, useFindOnly, keepCustomerOverRide, cs, programmingPoints: programmingPoints, doUpdateLinesLogic: doUpdateLinesLogic, formIcon: formIcon))
+                    using (GlobalChangesSeriesStatus status = new GlobalChangesSeriesStatus(changeOptions, quote, appObject, useFindOnly, keepCustomerOverRide, cs, System.Globalization.CultureInfo.CurrentCulture, GlobalChangesContext.CenterPoint, doUpdateLinesLogic, formIcon, programmingPoints))
                     {
                         status.ShowDialog();
                         foreach (Guid item in status.AffectedLineItemMasters)

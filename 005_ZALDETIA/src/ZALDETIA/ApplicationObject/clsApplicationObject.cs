@@ -2999,6 +2999,18 @@ namespace ZALDETIA.ApplicationObject
 
 		/// <summary> This method is used to insert a performance record.</summary>
 		/// <remarks>none.</remarks>
+		/// <summary>A timed record of the application's own work (not configurator data).</summary>
+		public void InsertPerformanceRecordTimed(DateTime StartTime, DateTime EndTime, PerformanceData.TimedInfoOperation Operation, bool LocalOperation, ConfiguratorTypes ConfiguratorType)
+		{
+			InsertPerformanceRecordTimed(StartTime, EndTime, Operation, LocalOperation, ConfiguratorType, false, null);
+		}
+
+		/// <summary>One use of an operation of the application's own (not configurator data).</summary>
+		public void InsertPerformanceRecordOperationTotals(PerformanceData.OperationType Operation, bool LocalOperation, ConfiguratorTypes ConfiguratorType)
+		{
+			InsertPerformanceRecordOperationTotals(Operation, LocalOperation, ConfiguratorType, 1, false, null, string.Empty);
+		}
+
 		public void InsertPerformanceRecordTimed(DateTime StartTime, DateTime EndTime, PerformanceData.TimedInfoOperation Operation, bool LocalOperation, ConfiguratorTypes ConfiguratorType, bool IsConfiguratorData)
 		{
 			InsertPerformanceRecordTimed(StartTime, EndTime, Operation, LocalOperation, ConfiguratorType, IsConfiguratorData, null);
