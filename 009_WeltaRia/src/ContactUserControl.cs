@@ -815,7 +815,7 @@ namespace WeltaRia
 					
 			// Users referenced by contacts in either database are first added to the other side,
 			// so the contacts copied next can refer to them.
-			cDA.GetNeededUserIDsForContactSync(SyncDatabasePath, ref lLocalUserNeeded, ref lSourceUserNeeded);
+			cDA.GetNeededUserIDsForContactSync(SyncDatabasePath, out lLocalUserNeeded, out lSourceUserNeeded);
 			// Lookups run only when users are needed. Otherwise empty lists are passed on.
 			if (lLocalUserNeeded.Count > 0)
 				oLocalUserNeeded = GetUsersList(lLocalUserNeeded);

@@ -12,9 +12,11 @@ using ZALDETIA.HelperClasses;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.ApplicationPrefs;
 using WeltaRia.CenterpointQuoteControlsResources;
-using WeltaRia.CenterpointResources;
 using WeltaRia.SpecialOrder;
+using WeltaRia.CenterpointResources;
 using Strings = WeltaRia.CenterpointResources.Strings;
+using CommonLibrary = ZALDETIA.CommonLibrary;
+using HelperClasses = ZALDETIA.HelperClasses;
 
 namespace WeltaRia
 {
@@ -94,7 +96,7 @@ namespace WeltaRia
             // Manufacturer users bypass the queued-order and background-process block.
             if (!appObject.User.Manufacturer
                 && (queueBackgroundProcess = appObject.LocalDataAccess.GetQuoteBackgroundProcess(
-                    data.TargetQuoteID, ref dealerID, ref buyingGroupID))
+                    data.TargetQuoteID, out dealerID, out buyingGroupID))
                 != QueueBackgroundProcess.None)
             {
                 string process;
@@ -134,7 +136,7 @@ namespace WeltaRia
                     //We can't be sure the quote is still there after hours, so we have to
                     //reload the quote again here, and not assume it's still in the container.
                     quoteIsCurrent = false;
-                    targetQuote = data.SQO.LoadQuote(data.TargetQuoteID, true, false, appObject.AppConfig.ApplicationName);
+                    targetQuote = data.SQO.LoadQuote(data.TargetQuoteID, true, false, appObject.AppConfig.ApplicationName, false);
                     if (targetQuote == null)
                     {
                         CommonLibrary.ZALDETIABox.Show(CenterpointResources.Strings.FailedToLoadQuote, CenterpointResources.Strings.LineItemCopy);
@@ -144,7 +146,7 @@ namespace WeltaRia
                     targetQuote.BrandsAllowed = appObject.DataAccess.GetBrandsAllowed(
                         appObject.AppConfig.BrandFilter,
                         appObject.User.UserID,
-                        targetQuote.ClientID);
+                        targetQuote.ClientID, true);
                 }
             }
             else
@@ -175,7 +177,7 @@ namespace WeltaRia
             {
                 var archived = false;
                 PKVersionInfoList pkInfoList = null;
-                var isDownloadable = LineItemMasterHelper.IsDownloadablePK(appObject, sourceLIM.ConfiguratorID, sourceLIM.ProductKnowledgeVer, ref archived, ref pkInfoList);
+                var isDownloadable = LineItemMasterHelper.IsDownloadablePK(appObject, sourceLIM.ConfiguratorID, sourceLIM.ProductKnowledgeVer, out archived, ref pkInfoList);
                 if (isDownloadable)
                 {
                    if (archived)
@@ -487,8 +489,8 @@ namespace WeltaRia
                         hasPricingPermDlr,
                         DialogOwner,
                         false, 
-                        ref keepDealerPrices,
-                        ref keepCustomerPrices);
+                        out keepDealerPrices,
+                        out keepCustomerPrices);
 
                     copyParamInfo.KeepOverriddenCustomerPrice = keepCustomerPrices;
                     copyParamInfo.KeepOverriddenDealerPrice = keepDealerPrices;

@@ -145,7 +145,7 @@ namespace WeltaRia
 		/// </summary>
 		private void CleanLineItemsForCopying()
 		{
-			bool bAllowVendorIndependenPricingChanges = m_oAppObject.AppConfig.AllowVendorIndependentPricingChanges;
+			bool bAllowVendorIndependenPricingChanges = m_oAppObject.AppConfig.AllowVendorIndependentPricingChanges != AllowVendorIndependentPricingChanges.Never;
 
 			foreach(clsLineItemMaster oLIM in m_oLIMList)
 			{

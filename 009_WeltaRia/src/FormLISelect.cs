@@ -20,6 +20,7 @@ using ZALDETIA.GeneralUI;
 using WeltaRia.SpecialOrder;
 using ZALDETIA.HelperClasses;
 using HelperClassesResources = ZALDETIA.HelperClasses.Resources;
+using HelperClasses = ZALDETIA.HelperClasses;
 
 namespace WeltaRia
 {
@@ -757,9 +758,9 @@ namespace WeltaRia
 							bool bTemp = false;
 							foreach(Object o in oLineItemMaster.LineItems)
 							{
-								oSQD.ValidData(dgvCells, null, out bTemp, false);
+								oSQD.ValidData(dgvCells, null, ref bTemp, false);
 							}
-							oSQD.ValidData(dataGridViewLI, null, out bTemp, false);
+							oSQD.ValidData(dataGridViewLI, null, ref bTemp, false);
 						}
 					}
 				}
@@ -820,9 +821,9 @@ namespace WeltaRia
                             bool bTemp = false;
                             foreach (Object o in oLineItemMaster.LineItems)
                             {
-                                oSQD.ValidData(dgvCells, null, out bTemp, false);
+                                oSQD.ValidData(dgvCells, null, ref bTemp, false);
                             }
-                            oSQD.ValidData(dataGridViewLI, null, out bTemp, false);
+                            oSQD.ValidData(dataGridViewLI, null, ref bTemp, false);
                         }
                         //It is a new item, refreshing the props isn't needed, since we just defaulted them.
                     }
@@ -881,7 +882,7 @@ namespace WeltaRia
             foreach (SelectedQuoteData sqd in alSQD)
             {
                 bool bOut = false;
-                sqd.ValidData(dataGridViewLI, null, out bOut, false);
+                sqd.ValidData(dataGridViewLI, null, ref bOut, false);
             }
 
             UpdateGridView();
@@ -993,8 +994,8 @@ namespace WeltaRia
 		                    }
 
 		                    bool bTemp = false;
-		                    sqd.ValidData(dvrTemp, null, out bTemp, false);
-		                    sqd.ValidData(dataGridViewLI, null, out bTemp, false);
+		                    sqd.ValidData(dvrTemp, null, ref bTemp, false);
+		                    sqd.ValidData(dataGridViewLI, null, ref bTemp, false);
 		                }
 		            }
 				}
@@ -1121,7 +1122,7 @@ namespace WeltaRia
 		        if (sqd.DataFieldColumn != null && sqd.DataFieldColumn.DisplayIndex == e.ColumnIndex)
 		        {
 		            bool bSuccess = false;
-		            if (sqd.ValidData(dvrTemp, oPreviousData, out bSuccess, false))
+		            if (sqd.ValidData(dvrTemp, oPreviousData, ref bSuccess, false))
 		            {
 		                bDirty = true;
 		            }
@@ -1141,7 +1142,7 @@ namespace WeltaRia
 		    foreach(SelectedQuoteData oSQD in alTemp)
 		    {
 		        bool bTemp = false;
-		        oSQD.ValidData(dataGridViewLI, null, out bTemp, false);
+		        oSQD.ValidData(dataGridViewLI, null, ref bTemp, false);
 		    }
 		}
 
@@ -1153,8 +1154,8 @@ namespace WeltaRia
             {
                 foreach (SelectedQuoteData sqd in alSQD)
                 {
-                    bool bTemp;
-                    sqd.ValidData(dataGridViewLI.Rows[e.RowIndex], null, out bTemp, false);
+                    bool bTemp = false;
+                    sqd.ValidData(dataGridViewLI.Rows[e.RowIndex], null, ref bTemp, false);
                 }
             }         
         }
@@ -1171,8 +1172,8 @@ namespace WeltaRia
             {
                 if (sqd.DataFieldPanel != null)
                 {
-                    bool bTemp;
-                    sqd.ValidData(dataGridViewLI, oPreviousData, out bTemp, false);
+                    bool bTemp = false;
+                    sqd.ValidData(dataGridViewLI, oPreviousData, ref bTemp, false);
                     // Leaving a header field marks the form dirty even when nothing was typed.
                     bDirty = true; // HEADER HAVE CHANGED
                 }
@@ -1232,7 +1233,7 @@ namespace WeltaRia
             {
                 for (k = 0; bValid && k < alSQD.Count; k++)
                 {
-                    bValid = bValid && alSQD[k].ValidData(dataGridViewLI.Rows[j], null, out bTemp, true);
+                    bValid = bValid && alSQD[k].ValidData(dataGridViewLI.Rows[j], null, ref bTemp, true);
                 }
                 // The for loop has already stepped k past the check that failed, so k - 1 points
                 // back at it. For example, if the third entry (k = 2) fails, k ends at 3 and is
@@ -1255,7 +1256,7 @@ namespace WeltaRia
 
             // We just want to send the last break to the user.
             for (k = 0; bValid && k < alSQD.Count; k++)
-                bValid = bValid && alSQD[k].ValidData(dataGridViewLI, null, out bTemp, true);
+                bValid = bValid && alSQD[k].ValidData(dataGridViewLI, null, ref bTemp, true);
 
             // Same step back as in the row loop: on failure k - 1 is the entry whose grid-wide
             // check returned false. On success k returns to 0.
@@ -1399,19 +1400,19 @@ namespace WeltaRia
 
 					// When masters are shown, only master rows and untagged rows are written.
 					// Otherwise every row is written.
-					if(!m_bShowLineItemMaster || dvrRow.Tag == null ||  (SelectedQuoteDatLineTypes)dvrRow.Tag == SelectedQuoteDatLineTypes.LINEITEMMASTER)
+					if(!m_bShowLineItemMaster || dvrRow.Tag == null ||  (SelectedQuoteDatLineTypes)dvrRow.Tag == SelectedQuoteDatLineTypes.LineItemMaster)
 					{
 						clsLineItem oLI = null;
 						clsLineItem oSourceLI = null;
 	
 						// Line-level data is saved only for rows that are not master rows.
-						if(dvrRow.Tag != null && (SelectedQuoteDatLineTypes)dvrRow.Tag != SelectedQuoteDatLineTypes.LINEITEMMASTER)
+						if(dvrRow.Tag != null && (SelectedQuoteDatLineTypes)dvrRow.Tag != SelectedQuoteDatLineTypes.LineItemMaster)
 	                    {
 	                    	oLI = FindLI(oLIM, (Guid) dvrRow.Cells["columnLIGuid"].Value);
 	                    	oSourceLI = FindLI(oSourceLIM, oLI.SourceLineItem);
 	                    }
 
-	                    if(dvrRow.Tag != null && (SelectedQuoteDatLineTypes)dvrRow.Tag != SelectedQuoteDatLineTypes.LINEITEMMASTER && oLI == null)
+	                    if(dvrRow.Tag != null && (SelectedQuoteDatLineTypes)dvrRow.Tag != SelectedQuoteDatLineTypes.LineItemMaster && oLI == null)
 		                {
 		                    throw new NoNullAllowedException("Corrupted Item List");
 		                }
@@ -1472,7 +1473,7 @@ namespace WeltaRia
                         int iCellNumber = this.dataGridViewLI.Rows.Add();
                         dvrLIM = dataGridViewLI.Rows[iCellNumber];
                         dvrLIM.DefaultCellStyle = csEven;
-                        dvrLIM.Tag = SelectedQuoteDatLineTypes.LINEITEMMASTER;
+                        dvrLIM.Tag = SelectedQuoteDatLineTypes.LineItemMaster;
 
                         if (oLIM != null)
                         {

@@ -10,8 +10,8 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.AdvancedSearch;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
-using WeltaRia.CenterpointResources;
 using WeltaRia.ProgrammingPoints;
+using WeltaRia.CenterpointResources;
 using ZALDETIA.QuoteManagement;
 
 namespace WeltaRia
@@ -171,7 +171,7 @@ namespace WeltaRia
       m_gQuoteID = Guid.Empty;
 
       BaseAdvancedSearch search = CreateSearchObject();
-      FieldList liFields = search.SearchObject.FieldsList;
+      var liFields = search.SearchObject.FieldsList;
 
       // Only the first field with the matching name receives the typed number. If the search
       // object has no such field, it runs without that criterion and the entered flag stays unset.

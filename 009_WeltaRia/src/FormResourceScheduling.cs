@@ -2,7 +2,6 @@ using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CenterpointUI;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonUI;
 using WeltaRia.ProgrammingPoints;
 using ResourceScheduling;
 using System;

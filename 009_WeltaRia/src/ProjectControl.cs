@@ -8,14 +8,14 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.GeneralUI;
-using WeltaRia.CenterpointResources;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.RemoteDataAccessSQL;
 using ZALDETIA.QuoteManagement;
 using ZALDETIA.CenterpointUI;
-using ZALDETIA.LogUtility;
 using WeltaRia.ProgrammingPoints;
+using WeltaRia.CenterpointResources;
+using QuoteInfo = ZALDETIA.IDataAccess.QuoteInfo;
 
 namespace WeltaRia
 {
@@ -1742,7 +1742,7 @@ namespace WeltaRia
                         {
                             foreach (Guid quoteGuid in successfullyRestoredQuoteGuids)
                             {
-                                AppObject.LocalDataAccess.UpdateUserRecentQuotesTable(quoteGuid, AppObject.User.UserID, true);
+                                AppObject.LocalDataAccess.UpdateUserRecentQuotesTable(quoteGuid, AppObject.User.UserID);
                             }
                         }
                     }

@@ -7,8 +7,8 @@ using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.HelperClasses;
 using ZALDETIA.IDataAccess;
-using WeltaRia.CenterpointResources;
 using WeltaRia.ProgrammingPoints;
+using WeltaRia.CenterpointResources;
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -16,6 +16,7 @@ using System.Drawing;
 using System.Linq;
 using System.Windows.Forms;
 using TenTec.Windows.iGridLib;
+using QuoteInfo = ZALDETIA.IDataAccess.QuoteInfo;
 
 namespace WeltaRia
 {
@@ -100,7 +101,7 @@ namespace WeltaRia
         public event OnCreateTemplate CreateQuoteFromTemplate;
 
         private List<clsQuotation> m_lOpenQuotes;
-        private List<Guid> m_lSelectedQuotes;
+        protected List<Guid> m_lSelectedQuotes;
         private clsApplicationObject m_oAppObject;
         private WeltaRia.ProgrammingPoints.AProgrammingPoints m_oProgrammingPoints;
         private SimpleQuoteOperations m_oSimpleQuoteOperations;
@@ -734,7 +735,7 @@ namespace WeltaRia
                     clsQuotation chosenQuote = m_oSimpleQuoteOperations.LoadQuote(quote.QuoteID, true, false, m_oAppObject.AppConfig.ApplicationName, false);
                     if (chosenQuote != null)
                     {
-                        if (chosenQuote.ChildType != ChildQuoteTypes.MainQuote && chosenQuote.ChildType != ChildQuoteTypes.ContractAdjustment && chosenQuote.ChildType != ChildQuoteTypes.ServiceOrderQuote)
+                        if (chosenQuote.ChildType != ChildQuoteTypes.None && chosenQuote.ChildType != ChildQuoteTypes.ContractAdjustment && chosenQuote.ChildType != ChildQuoteTypes.ServiceOrder)
                         {
                             oChildQuote = chosenQuote;
                             Guid parentID = quote.ParentQuoteID;
@@ -1699,8 +1700,8 @@ namespace WeltaRia
                             menuItemClearTree.Visible = false;
                             mnuOpportunity.Visible = m_oAppObject.AppConfig.AllowCreateQuoteFromOpportunity && !m_oAppObject.User.ValidateSecurity("CannotImportOpportunity");
                             mnuOpportunity.Enabled = m_oAppObject.NetworkIsAvailable;
-                            mnuCreateCredit.Visible = m_oAppObject.User.Manufacturer && (((m_oAppObject.AppConfig.AllowCredits && m_oAppObject.User.ValidateSecurity("CanModifyCredits")) && (quote.IsInvoiced || quote.ChildType != ChildQuoteTypes.MainQuote)) || m_oAppObject.AppConfig.OnlyAllowReturnsWhenInvoiced);
-                            bEditReturnAvailable = (quote.IsInvoiced || quote.ChildType != ChildQuoteTypes.MainQuote || !m_oAppObject.AppConfig.OnlyAllowReturnsWhenInvoiced);
+                            mnuCreateCredit.Visible = m_oAppObject.User.Manufacturer && (((m_oAppObject.AppConfig.AllowCredits && m_oAppObject.User.ValidateSecurity("CanModifyCredits")) && (quote.IsInvoiced || quote.ChildType != ChildQuoteTypes.None)) || m_oAppObject.AppConfig.OnlyAllowReturnsWhenInvoiced);
+                            bEditReturnAvailable = (quote.IsInvoiced || quote.ChildType != ChildQuoteTypes.None || !m_oAppObject.AppConfig.OnlyAllowReturnsWhenInvoiced);
                             // A quote counts as read-only if it is flagged read-only and the user
                             // lacks ModifyReadOnlyQuotes, or if it is an unprocessed rubber stamp,
                             // whatever the flag says.
@@ -1785,7 +1786,7 @@ namespace WeltaRia
                                     }
                                     // Credit memos and returns also lose copy, new quote, print
                                     // and download.
-                                    if (quote.ChildType == ChildQuoteTypes.CreditMemo || quote.ChildType == ChildQuoteTypes.ReturnQuote)
+                                    if (quote.ChildType == ChildQuoteTypes.Credit || quote.ChildType == ChildQuoteTypes.Return)
                                     {
                                         this.ViewErrorMenuItem.Visible = false;
                                         this.CopyMenuItem.Enabled = false;
@@ -1924,7 +1925,7 @@ namespace WeltaRia
                                         mnuCustomProcess.Visible = true;
                                     }
 
-                                    if (m_oAppObject.AppConfig.AllowCredits && (quote.IsInvoiced || quote.ChildType != ChildQuoteTypes.MainQuote || !m_oAppObject.AppConfig.OnlyAllowReturnsWhenInvoiced) && m_oAppObject.User.ValidateSecurity("CanModifyCredits"))
+                                    if (m_oAppObject.AppConfig.AllowCredits && (quote.IsInvoiced || quote.ChildType != ChildQuoteTypes.None || !m_oAppObject.AppConfig.OnlyAllowReturnsWhenInvoiced) && m_oAppObject.User.ValidateSecurity("CanModifyCredits"))
                                     {
                                         mnuCreateCredit.Visible = true;
                                     }
@@ -2028,7 +2029,7 @@ namespace WeltaRia
                                     {
                                         this.mnuRemoveFromVerificationQueue.Visible = false;
                                     }
-                                    if (quote.QuoteStatus == QuoteStatus.PendingScratchError && quote.ChildType == ChildQuoteTypes.MainQuote && m_oAppObject != null && m_oAppObject.AppConfig != null && m_oAppObject.AppConfig.UseQuoteTemplates && m_oAppObject.NetworkIsAvailable)
+                                    if (quote.QuoteStatus == QuoteStatus.PendingScratchError && quote.ChildType == ChildQuoteTypes.None && m_oAppObject != null && m_oAppObject.AppConfig != null && m_oAppObject.AppConfig.UseQuoteTemplates && m_oAppObject.NetworkIsAvailable)
                                     {
                                         toolStripMenuItemCreateTemplate.Enabled = true;
                                         toolStripMenuItemCreateTemplate.Visible = true;
@@ -2358,12 +2359,12 @@ namespace WeltaRia
                 ProjectGridDisplayQuoteInfo quote = (ProjectGridDisplayQuoteInfo)row.Tag;
                 if (quote != null)
                 {
-                    if (SelectedQuote != null && quote.ChildType == ChildQuoteTypes.ReturnQuote)
+                    if (SelectedQuote != null && quote.ChildType == ChildQuoteTypes.Return)
                     {
                         menuItemEditReturn_Click(null, null);
                         return;
                     }
-                    else if (SelectedQuote != null && quote.ChildType == ChildQuoteTypes.CreditMemo)
+                    else if (SelectedQuote != null && quote.ChildType == ChildQuoteTypes.Credit)
                     {
                         if (CreateCreditClicked != null)
                         {
@@ -3306,7 +3307,7 @@ namespace WeltaRia
                         {
                             theQuote = parent;
                         }
-                        if (theQuote != null && theQuote.ChildType == ChildQuoteTypes.MainQuote)
+                        if (theQuote != null && theQuote.ChildType == ChildQuoteTypes.None)
                         {
                             CreateServiceOrderClicked(theQuote);
                         }
@@ -3338,7 +3339,7 @@ namespace WeltaRia
                         if (theQuote != null)
                         {
                             int licensed = m_oAppObject.DataAccess.GetLicenseIDForClient(theQuote.ClientID, LicensedModules.ServiceOrder.ToString());
-                            if (theQuote.ChildType == ChildQuoteTypes.MainQuote)
+                            if (theQuote.ChildType == ChildQuoteTypes.None)
                             {
                                 if (m_oAppObject.User.UserContext != UserContexts.None || licensed > 0)
                                 {
@@ -3500,7 +3501,7 @@ namespace WeltaRia
 
                         if (theQuote != null)
                         {
-                            if (theQuote.ChildType == ChildQuoteTypes.MainQuote)
+                            if (theQuote.ChildType == ChildQuoteTypes.None)
                             {
                                 if (!m_oAppObject.RemoteDataAccessSQL.GetClientContractAdjustments(theQuote.ClientID))
                                 {
@@ -3520,13 +3521,13 @@ namespace WeltaRia
                                     case ChildQuoteTypes.ContractAdjustment:
                                         ChildType = "contract adjustment";
                                         break;
-                                    case ChildQuoteTypes.CreditMemo:
+                                    case ChildQuoteTypes.Credit:
                                         ChildType = "credit";
                                         break;
-                                    case ChildQuoteTypes.ReturnQuote:
+                                    case ChildQuoteTypes.Return:
                                         ChildType = "return";
                                         break;
-                                    case ChildQuoteTypes.ServiceOrderQuote:
+                                    case ChildQuoteTypes.ServiceOrder:
                                         ChildType = "service order";
                                         break;
                                     default:

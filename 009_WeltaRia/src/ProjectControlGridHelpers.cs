@@ -1,9 +1,9 @@
 using System;
-using WeltaRia.CenterpointResources;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.Scheduling;
 using WeltaRia.ProgrammingPoints;
+using WeltaRia.CenterpointResources;
 using TenTec.Windows.iGridLib;
 
 namespace WeltaRia
@@ -79,7 +79,7 @@ namespace WeltaRia
                 case ChildQuoteTypes.Credit:
                     imageIndex = IMAGEINDEX_CREDIT;
                     break;
-                case ChildQuoteTypes.Contract_Adjustment:
+                case ChildQuoteTypes.ContractAdjustment:
                     imageIndex = IMAGEINDEX_CONTRACT_ADJUSTMENT;
                     break;
                 case ChildQuoteTypes.ServiceOrder:

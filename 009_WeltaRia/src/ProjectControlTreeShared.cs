@@ -17,7 +17,7 @@ using ZALDETIA.LocalDataAccess;
 using ZALDETIA.User;
 
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.Forms.ProjectControl;
+using Message = System.Windows.Forms.Message;
 
 namespace WeltaRia
 {
@@ -179,7 +179,7 @@ namespace WeltaRia
 						retVal = IMAGEINDEX_SERVICEORDER;
 					}
 					break;
-				case ChildQuoteTypes.ArchivedQuote:
+				case ChildQuoteTypes.Archived:
 					retVal = IMAGEINDEX_ARCHIVED_QUOTE;
 					break;
 				default:
@@ -681,10 +681,10 @@ namespace WeltaRia
 						if (text != null)
 						{
 							// Calculate the location of the tooltip - just at the top-left corner of the cell, don't go beyond the screen
-							Rectangle loc = cell.Bounds;
+							System.Drawing.Rectangle loc = cell.Bounds;
 							// The offset of one pixel up and left lines the tooltip border up with
 							// the cell edge.
-							Point pt = new Point(loc.X - 1, loc.Y - 1);
+							System.Drawing.Point pt = new System.Drawing.Point(loc.X - 1, loc.Y - 1);
 							pt = ((Control)grid).PointToScreen(pt);
 							fToolTipIsActive = true;
 							fToolTipForm.ShowAsToolTip(pt, text);
@@ -753,7 +753,7 @@ namespace WeltaRia
 			{
 				// Find cell from the mouse position, skipping MouseOver test, that may not
 				// complete because of the tooltip activation.
-				Point pt = Control.MousePosition;
+				System.Drawing.Point pt = Control.MousePosition;
 				// The grid is read from the stored field rather than the sender, because the tick
 				// event carries only the timer.
 				pt = ((Control)fToolTipTimerGrid).PointToClient(pt);
@@ -840,7 +840,7 @@ namespace WeltaRia
 				e.Graphics.DrawRectangle(SystemPens.ControlDarkDark, 0, 0, this.ClientRectangle.Width - 1, this.ClientRectangle.Height - 1);
 			}
 
-			public void ShowAsToolTip(Point location, string text)
+			public void ShowAsToolTip(System.Drawing.Point location, string text)
 			{
 				Size TextSize = new Size(0, 0);
 				Graphics gr = this.CreateGraphics();
@@ -859,7 +859,7 @@ namespace WeltaRia
 				}
 
 				// Make sure the tooltip is completelly visible onscreen
-				Rectangle workingArea = System.Windows.Forms.Screen.GetWorkingArea(location);
+				System.Drawing.Rectangle workingArea = System.Windows.Forms.Screen.GetWorkingArea(location);
 				// The right edge is clamped first, and then the left edge only when no right clamp
 				// happened. A tooltip wider than the working area ends up starting left of it.
 				if (location.X + TextSize.Width > workingArea.X + workingArea.Width)

@@ -23,6 +23,8 @@ using ZALDETIA.WorkflowProject;
 
 using Binding = System.Windows.Forms.Binding;
 using Point = System.Drawing.Point;
+using HelperClasses = ZALDETIA.HelperClasses;
+using Message = System.Windows.Forms.Message;
 
 namespace WeltaRia
 {
@@ -58,7 +60,7 @@ namespace WeltaRia
         #region Private Quote Control Members
 
         private DragDropEffects m_effectCurrentEffect;
-        private Point m_pointDragStartPosition = Point.Empty;
+        private System.Drawing.Point m_pointDragStartPosition = System.Drawing.Point.Empty;
         private clsApplicationObject m_oAppObject;
         private clsQuotation m_oCurrentQuote;
         private ZALDETIA.Contacts.clsContacts m_oContacts;
@@ -390,8 +392,8 @@ namespace WeltaRia
 
         private TabPage HoverTab()
         {
-            Point screen = Cursor.Position;
-            Point client = m_tcQuoteLevel.PointToClient(screen);
+            System.Drawing.Point screen = Cursor.Position;
+            System.Drawing.Point client = m_tcQuoteLevel.PointToClient(screen);
             for (int i = 0; i <= m_tcQuoteLevel.TabCount - 1; i++)
             {
                 if (m_tcQuoteLevel.GetTabRect(i).Contains(client))
@@ -491,7 +493,7 @@ namespace WeltaRia
             }
 
             TabPage currentTabPage = m_tcQuoteLevel.TabPages[e.Index];
-            Rectangle currentTabRectangle = m_tcQuoteLevel.GetTabRect(e.Index);
+            System.Drawing.Rectangle currentTabRectangle = m_tcQuoteLevel.GetTabRect(e.Index);
             SolidBrush textbrush = new SolidBrush(Color.Black);
             LinearGradientBrush linearGradientBrush;
             StringFormat stringFormat = new StringFormat();
@@ -562,13 +564,13 @@ namespace WeltaRia
                 PointF p = new PointF(currentTabRectangle.Left + (currentTabRectangle.Width / 2), currentTabRectangle.Top + (currentTabRectangle.Height / 2));
                 e.Graphics.TranslateTransform(p.X, p.Y);
                 e.Graphics.RotateTransform(angle);
-                currentTabRectangle = new Rectangle(-(currentTabRectangle.Height / 2), -(currentTabRectangle.Width / 2), currentTabRectangle.Height, currentTabRectangle.Width);
+                currentTabRectangle = new System.Drawing.Rectangle(-(currentTabRectangle.Height / 2), -(currentTabRectangle.Width / 2), currentTabRectangle.Height, currentTabRectangle.Width);
             }
 
             e.Graphics.FillRectangle(linearGradientBrush, currentTabRectangle);
 
             //Determines the position of the text giving accommodation for the image at the end
-            Rectangle textRectangle = currentTabRectangle;
+            System.Drawing.Rectangle textRectangle = currentTabRectangle;
 
             if (currentTabPage.ImageIndex > -1)
             {
@@ -580,7 +582,7 @@ namespace WeltaRia
                     m_tcQuoteLevel.ImageList.Images[currentTabPage.ImageIndex],
                     currentTabRectangle.X + 5,
                     iYLocationForImage);
-                textRectangle = new Rectangle(
+                textRectangle = new System.Drawing.Rectangle(
                 currentTabRectangle.X + oTabImage.Width,
                     currentTabRectangle.Y,
                     currentTabRectangle.Width - oTabImage.Width,
@@ -607,7 +609,7 @@ namespace WeltaRia
         {
             if (e.Button == MouseButtons.Left)
             {
-                m_pointDragStartPosition = new Point(e.X, e.Y);
+                m_pointDragStartPosition = new System.Drawing.Point(e.X, e.Y);
             }
         }
 
@@ -618,7 +620,7 @@ namespace WeltaRia
                 return;
             }
             //If the mouse moves outside the rectangle, start the drag.
-            Rectangle dragBoxFromMouseDown = new Rectangle(
+            System.Drawing.Rectangle dragBoxFromMouseDown = new System.Drawing.Rectangle(
                 m_pointDragStartPosition,
                 Size.Empty);
             // A drag starts only once the mouse leaves a box of SystemInformation.DragSize around
@@ -634,7 +636,7 @@ namespace WeltaRia
                 }
             }
             //Reset the start point to empty
-            m_pointDragStartPosition = Point.Empty;
+            m_pointDragStartPosition = System.Drawing.Point.Empty;
         }
 
         private void m_tcQuoteLevel_DragEnter(object sender, DragEventArgs e)
@@ -679,10 +681,10 @@ namespace WeltaRia
                 // The target tab's rectangle is shrunk by 3 pixels, so the swap happens only near
                 // the tab centre. This keeps the two tabs from swapping back and forth at their
                 // shared edge.
-                Rectangle r = m_tcQuoteLevel.GetTabRect(m_tcQuoteLevel.TabPages.IndexOf(tab1));
+                System.Drawing.Rectangle r = m_tcQuoteLevel.GetTabRect(m_tcQuoteLevel.TabPages.IndexOf(tab1));
                 r.Inflate(-3, -3);
 
-                Point point = m_tcQuoteLevel.PointToClient(new Point(e.X, e.Y));
+                System.Drawing.Point point = m_tcQuoteLevel.PointToClient(new System.Drawing.Point(e.X, e.Y));
                 if (r.Contains(point))
                 {
                     SwapTabPages(tab2, tab1);
@@ -1263,7 +1265,7 @@ namespace WeltaRia
 
         private bool webView_SpawnNewBrowser(string uri)
         {
-            ZALDETIA.GeneralUI.FormFENMEROWebBrowser oFENMEROWebBrowser = new ZALDETIA.GeneralUI.FormFENMEROWebBrowser(this.m_oAppObject.AppConfig.ApplicationIconActual, new Uri(uri), this.webView.FileExtensionsThatSpawnNewBrowser, false);
+            ZALDETIA.CommonLibrary.FormFENMEROWebBrowser oFENMEROWebBrowser = new ZALDETIA.CommonLibrary.FormFENMEROWebBrowser(this.m_oAppObject.AppConfig.ApplicationIconActual, new Uri(uri), this.webView.FileExtensionsThatSpawnNewBrowser, false);
             oFENMEROWebBrowser.Show();
             // Always reports the request as handled after opening the separate browser window.
             return true;

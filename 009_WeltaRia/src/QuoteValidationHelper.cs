@@ -21,7 +21,7 @@ namespace WeltaRia
             {
                 // A missing vendor record and one flagged as invalid both fail the quote; an empty
                 // vendor list leaves it valid.
-                var dvp = appObject.VendorProcessList.GetVendor(vendor.VendorID);
+                var dvp = ((DealerVendorProcessList)appObject.VendorProcessList).GetVendor(vendor.VendorID);
                 if (dvp == null || !dvp.IsValid)
                 {
                     validQuote = false;

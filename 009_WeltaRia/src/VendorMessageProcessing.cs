@@ -2,7 +2,6 @@ using ZALDETIA.ApplicationObject;
 using WeltaRia.TalbeNor;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.WebCommon;
-using WeltaRia.LocalDataAccess;
 using System;
 using System.Collections.Generic;
 

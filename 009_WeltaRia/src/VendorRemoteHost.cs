@@ -11,7 +11,6 @@ using WeltaRia.Log;
 using System.Runtime.Remoting.Channels;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.WebCommon;
-using WeltaRia.LocalDataAccess;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.CommonLibrary.Quotation;
 using System.Runtime.Remoting.Lifetime;

@@ -354,7 +354,7 @@ namespace WeltaRia
 					int x = 0;
 					int y = 0;
 					ProjectControlNodeStruct struPNS = (ProjectControlNodeStruct)m_oFirstNode.Tag;
-					int metaID = struPNS.ID;
+					Guid metaID = struPNS.ID;
 
 					// If either node is absent from the list, its index stays 0 and the range
 					// starts at the first node.

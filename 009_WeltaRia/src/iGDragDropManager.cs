@@ -111,13 +111,13 @@ namespace WeltaRia
                     {
                         Int32 dstIndex;
 
-                        Point pt = new Point( e.X, e.Y );
+                        System.Drawing.Point pt = new System.Drawing.Point( e.X, e.Y );
                         pt = grid.PointToClient( pt );
                         // Auto-scroll band is half a default row high, measured from the edges of
                         // the cells area; e.g. a 20 px row scrolls when the pointer is within 10
                         // px of the top or bottom.
                         int scrollHeightToogle = grid.DefaultRow.Height/2;
-                        Rectangle r = grid.CellsAreaBounds;
+                        System.Drawing.Rectangle r = grid.CellsAreaBounds;
                         if ((pt.Y - r.Top) <= scrollHeightToogle)
                         {
                             // Each drag-over event moves one small step, so holding the pointer in
@@ -214,7 +214,7 @@ namespace WeltaRia
 
                 Type type = (new LineItemMasterDragAndDrop()).GetType();
 
-                Point pt = new Point( e.X, e.Y );
+                System.Drawing.Point pt = new System.Drawing.Point( e.X, e.Y );
                 pt = fDstGrid.PointToClient( pt );
                 // The row is found again from the drop point, not taken from fDstIndex.
                 Int32 dstIndex = GetDstIndexFromPoint( fDstGrid, pt.X, pt.Y );
@@ -397,11 +397,11 @@ namespace WeltaRia
             if ( fDstIndex >= 0 && fDstGrid != null )
             {
                 if ( fDstIndex < fDstGrid.Rows.Count )
-                    fDstGrid.Invalidate( new Rectangle( 0, fDstGrid.Rows[fDstIndex].Y - 2, fDstGrid.Width, 3 ) );
+                    fDstGrid.Invalidate( new System.Drawing.Rectangle( 0, fDstGrid.Rows[fDstIndex].Y - 2, fDstGrid.Width, 3 ) );
                 else if ( fDstIndex > 0 )
-                    fDstGrid.Invalidate( new Rectangle( 0, fDstGrid.Rows[fDstIndex - 1].Y + fDstGrid.Rows[fDstIndex - 1].Height - 2, fDstGrid.Width, 3 ) );
+                    fDstGrid.Invalidate( new System.Drawing.Rectangle( 0, fDstGrid.Rows[fDstIndex - 1].Y + fDstGrid.Rows[fDstIndex - 1].Height - 2, fDstGrid.Width, 3 ) );
                 else
-                    fDstGrid.Invalidate( new Rectangle( 0, fDstGrid.CellsAreaBounds.Y, fDstGrid.Width, 1 ) );
+                    fDstGrid.Invalidate( new System.Drawing.Rectangle( 0, fDstGrid.CellsAreaBounds.Y, fDstGrid.Width, 1 ) );
             }
         }
 

@@ -1,7 +1,10 @@
 using ZALDETIA.AutoloaderLib;
 using ZALDETIA.CommonLibrary;
-using WeltaRia.CenterpointResources;
 using System;
+using WeltaRia.CenterpointResources;
+using FENMEROProcess = ZALDETIA.AutoloaderLib.FENMEROProcess;
+using FENMEROLaunchProcessParams = ZALDETIA.AutoloaderLib.FENMEROLaunchProcessParams;
+using FENMEROLaunchProcessResult = ZALDETIA.AutoloaderLib.FENMEROLaunchProcessResult;
 
 namespace WeltaRia.ClientApplication
 {
@@ -46,7 +49,7 @@ namespace WeltaRia.ClientApplication
 
                     if (runAutoLoader)
                     {
-                        oFENMEROLaunchProcessParams.TargetApp = FENMEROProcess.Application.AutoLoader;
+                        oFENMEROLaunchProcessParams.TargetApp = FENMEROProcess.Application.Autoloader;
 
                         var parm2 = bUpdateCustomDB ? " 1" : " 0";  //updatecustomdb 
                         var parm3 = " 0";                           //callclient
@@ -65,7 +68,7 @@ namespace WeltaRia.ClientApplication
                     }
                     else
                     {
-                        oFENMEROLaunchProcessParams.TargetApp = FENMEROProcess.Application.AutoLoaderUpdater;
+                        oFENMEROLaunchProcessParams.TargetApp = FENMEROProcess.Application.AutoloaderUpdater;
 
                         // The updater takes a shorter list: application name, termserv,
                         // vendormode, and callclient set to "1".
@@ -77,7 +80,7 @@ namespace WeltaRia.ClientApplication
 
                     // This tells the launched tool which user interface to start afterwards. Any
                     // other interface adds no argument.
-                    if (QuotingAppUI == QuotingApplicationUI.Centerpoint)
+                    if (QuotingAppUI == QuotingApplicationUI.CenterPoint)
                     {
                         oFENMEROLaunchProcessParams.AdditionalParamaters.Add("runcenterpoint");
                     }

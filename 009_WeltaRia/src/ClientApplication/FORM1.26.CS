@@ -7,37 +7,16 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Globalization;
 using System.Runtime.Remoting;
-using ZALDETIA.DSConnections.ATIPricingEngine;
-using ZALDETIA.ImagePathingService;
-using ZALDETIA.Localization;
-using WeltaRia.ClientApplication.ReviewChanges;
 using WeltaRia.ClientApplication.CustomUI;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.HelperClasses;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.ProductLimit;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.ApplicationPrefs;
-using WeltaRia.ClientApplication.QuoteTabControlPage;
-using ZALDETIA.ConnectionInterface;
-using ZALDETIA.HelperClasses.GUI;
-using ZALDETIA.IConfigurator;
-using ZALDETIA.ATIPartNumbers;
-using ZALDETIA.CommonLibrary.ATIPricing;
 using ZALDETIA.CustomUIFramework.Events;
-using ZALDETIA.HelperClasses.ExtraPricing;
-using ATI.CommonLibrary.ATIPartNumbers;
-using UpdatePK;
-using ZALDETIA.CommonLibrary.FileCompression;
 using System.Drawing.Drawing2D;
-using ZALDETIA.CommunicationFramework;
-using CommunicationFactory = ZALDETIA.CommunicationFramework.MessageFactory;
-using ZALDETIA.HelperClasses.IO;
-using ZALDETIA.Workflow;
 using IDataAccessLib = ZALDETIA.IDataAccess;
-using IDataAccessLibShared = ZALDETIA.IDataAccess.Shared;
-using UpdatePKBLL = UpdatePKBusinessLogic;
 
 namespace WeltaRia.ClientApplication
 {

@@ -5,69 +5,40 @@ using System.Collections.Generic;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.Workflow;
-using WeltaRia.CenterpointResources;
 
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationPrefs;
 using ZALDETIA.HelperClasses;
 using ZALDETIA.Contacts;
 
-using ZALDETIA.RemotingSupportClasses;
-using ZALDETIA.LogUtility;
 using ZALDETIA.IDataAccess;
 
 
-using ZALDETIA.SpecialOrder;
-using ZALDETIA.ExtraPricing;
 using ZALDETIA.RemoteDataAccess;
-using ZALDETIA.DealerVendor;
 using ZALDETIA.RemoteDataAccessSQL;
 
 
-using ZALDETIA.Sync.ClientInventory;
-using ZALDETIA.SalesBallast;
-using ZALDETIA.AutoloaderApp;
-using ZALDETIA.BaseQuoteHeader;
-using ZALDETIA.ProjectProgressTracking;
-using ZALDETIA.QuoteExport;
 using System.Text;
 using ZALDETIA.CustomUIFramework;
 
-using ZALDETIA.Contacts.CustomContacts;
 
-using ZALDETIA.HelperClasses.Integration;
-using ZALDETIA.QuoteManagement.VersionManagement;
 
 using WeltaRia.ProgrammingPoints;
-using ZALDETIA.ContractLibrary.Common.Interfaces;
+using WeltaRia.CenterpointResources;
 using ZALDETIA.UpdatePK;
 using ZALDETIA.UpdatePKBusinessLogic;
 
-using ZALDETIA.ProductLibrary;
-using ZALDETIA.ContractLibrary.Common.Business;
-using ZALDETIA.Contacts.SharedContacts;
 
 namespace WeltaRia.ClientApplication
 {
 	/// <summary> Summary description for Form1. </summary>
 	public partial class Form1 : Form
 	{
-		private AProgrammingPoints m_oProgrammingPoints;
-		private clsQuotation oQuoteCopy;
 
-		private QuoteBusinessLogic m_oQuoteBusinessLogic;
-		private clsApplicationObject AppObject;
 
-		private System.Collections.Generic.Dictionary<Guid, CurrentQuote> m_oCQ;
-		private SimpleQuoteOperations oSQO;
-		private IDataAccess.IDataAccess oDataAccess;
 
-		private ProjectControl projectControl1;
 
-		private bool m_bOpenFromOrderHoldForm = false;
 
-		private QuoteControl m_oQuoteControl;
 
 		/// <summary>
 		/// Opens a quote in the form. Every failed check after the load goes through ResetQuote,
@@ -183,7 +154,7 @@ namespace WeltaRia.ClientApplication
 									ChildQuoteTypes cChildQuoteTypes = oSubQuote.oCurrentOpenQuote.ChildType;
 									bool blnCanOpenSubQuote = true;
 									string strCannotOpenSubquoteMessage = null;
-									if (cChildQuoteTypes == ChildQuoteTypes.ReturnQuote)
+									if (cChildQuoteTypes == ChildQuoteTypes.Return)
 									{
 										blnCanOpenSubQuote = false;
 										strCannotOpenSubquoteMessage = Strings.CannotOpenParentQuoteWhileReturnChildQuoteIsOpen;

@@ -6,12 +6,10 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CenterpointUI;
 using ZALDETIA.QuoteManagement;
-using WeltaRia.CenterpointResources;
 using WeltaRia.WebCommon;
+using WeltaRia.CenterpointResources;
 using ZALDETIA.LocalDataAccess;
-using ZALDETIA.ProgrammingPoints;
 using ZALDETIA.HelperClasses;
-using WeltaRia.QuotationData;
 using ZALDETIA.CustomUIFramework;
 
 namespace WeltaRia.ClientApplication

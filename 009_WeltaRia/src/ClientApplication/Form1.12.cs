@@ -1,4 +1,3 @@
-using AxSHDocVw;
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -10,31 +9,20 @@ using ZALDETIA.CenterpointQuoteControls;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.WPF;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.Contacts;
-using ZALDETIA.Contacts.DataAccess;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.User.DataAccess;
 using ZALDETIA.User;
 using ZALDETIA.ApplicationPrefs;
-using ZALDETIA.ApplicationPrefs.DataAccess;
-using ZALDETIA.DealerVendor.DataAccess;
 using ZALDETIA.GeneralUI;
-using ZALDETIA.HelperClasses.Compression;
-using ZALDETIA.CommonUI;
-using ZALDETIA.CommonUI.LineItemControl;
-using ZALDETIA.CommonUI.Vendor;
 using ZALDETIA.WorkflowProject;
-using AdministrativeWorkstation;
 using ZALDETIA.PrefsGlobalChanges;
 using ZALDETIA.HelperClasses;
 
-using ZALDETIA.Workflow;
-using ZALDETIA.Workflow.Components;
-using ZALDETIA.CommonLibrary.Workflow;
-using WorkflowQueueData = ZALDETIA.CommonLibrary.Workflow.WorkflowQueueData;
-using WorkflowStatusData = ZALDETIA.CommonLibrary.Workflow.WorkflowStatusData;
+using static ZALDETIA.CommonLibrary.Workflow;
+using ZALDETIA.CommonLibrary.WPF;
+using HelperClasses = ZALDETIA.HelperClasses;
+using CommonLibrary = ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.ClientApplication
 

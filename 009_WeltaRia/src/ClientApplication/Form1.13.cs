@@ -7,35 +7,20 @@ using System.Xml.XPath;
 using System.Runtime.InteropServices;
 
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.ApplicationObject.Links;
 using ZALDETIA.WorkflowProject;
 using ZALDETIA.LocalDataAccess;
 using ZALDETIA.RemoteDataAccess;
 using ZALDETIA.Contacts;
-using ZALDETIA.PlugInHelper;
-using ZALDETIA.PlugIn.ParadigmPlus;
 using ZALDETIA.HelperClasses; 
 using ZALDETIA.QuoteManagement;
-using ZALDETIA.QuoteManagement.FormAssemblies;
-using ZALDETIA.QuoteManagement.FormAssemblies.LoadQuote;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.CommonLibrary;
-using WeltaRia.CenterpointUI; 
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.UnitConfigurationSerialize;
-using ZALDETIA.SpecialOrder;
 using WeltaRia.WebCommon;
-using WeltaRia.GlobalPreference.FormAssemblies; 
 
 using WeltaRia.ClientApplication;
-using WeltaRia.ClientApplication.Helper;
-using WeltaRia.ClientApplication.Forms;
-using WeltaRia.ClientApplication.Contacts.Forms;
-using WeltaRia.LineItemControl;
 
 using System.Windows.Forms;
-using ZALDETIA.DealerVendor;
-using WeltaRia.PartPriceQuote; 
 
 namespace WeltaRia.ClientApplication
 {

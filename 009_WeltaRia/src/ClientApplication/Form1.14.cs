@@ -10,28 +10,17 @@ using System.Windows.Forms;
 using System.Runtime.CompilerServices;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Certify;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonUIWinForms;
 using ZALDETIA.HelperClasses;
 using ZALDETIA.IDataAccess;
 using WeltaRia.ClientApplication;
-using WeltaRia.CenterpointResources;
 using WeltaRia.DisplayCertifyReport;
-using WeltaRia.Forms;
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.Workflow;
+using WeltaRia.CenterpointResources;
 using ZALDETIA.QuoteManagement;
-using ZALDETIA.QuoteManagement.QuoteBrowse;
-using ZALDETIA.QuoteManagement.Quotation;
-using ZALDETIA.QuoteManagement.Quotation.QuoteHelpers;
 using ZALDETIA.User;
-using LogUtility;
-using ConfiguratorInterface;
-using ProtoTypes;
-using QuoteReceipt;
-using ZALDETIA.QuoteManagement.BulkCopy;
-using WeltaRia.QuoteMergeExceptionsWindow;
+using CommonLibrary = ZALDETIA.CommonLibrary;
+using ZALDETIA.CenterpointUI;
 
 namespace WeltaRia.ClientApplication
 {
@@ -583,7 +572,7 @@ namespace WeltaRia.ClientApplication
 
                     DealerVendorRemoteDataAccessOutputParameter oOut = new DealerVendorRemoteDataAccessOutputParameter();
 
-                    fSuccess = oDealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(this.AppObject.AppConfig, oDealerVendorProcess, RunFunctionAction.CopyQuote, oInput, ref oOut, ref fRemoteSystemError);
+                    fSuccess = oDealerVendorProcessList.RunDealerVendorRemoteDataAccessFunction(this.AppObject.AppConfig, oDealerVendorProcess, RunFunctionAction.CopyQuote, oInput, out oOut, out fRemoteSystemError);
                     // Results are handled only when fRemoteSystemError is true after the call.
                     // When it is false, neither errors nor data are recorded, and the vendor quote
                     // is not re-created.

@@ -13,9 +13,7 @@
 #define Version11
 #define UseICustomContact
 
-using QuoteManagement;
 
-using Contacts;
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -26,26 +24,13 @@ using System.Runtime.InteropServices;
 using System.IO;
 using ZALDETIA.Contacts;
 
-using ZALDETIA.DataAccess;
 using ZALDETIA.LocalDataAccess;
 using ZALDETIA.RemoteDataAccess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.DataClasses;
-using ZALDETIA.PriceSheet;
-using WeltaRia.QuoteManagement;
-using ZALDETIA.ResourceScheduling;
-using ZALDETIA.ResourceScheduling.Schedulers.LineItem;
-using ZALDETIA.ResourceScheduling.Schedulers.QuoteHeader;
-using ZALDETIA.Loader;
-using ZALDETIA.SharedUI;
-using ZALDETIA.BaseAdvSearch;
-using ZALDETIA.QuoteSearch;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.NoteReader;
 using ZALDETIA.User;
-using ZALDETIA.CommonUI;
 using ZALDETIA.QuoteManagement;
 using ZALDETIA.HelperClasses;
 
@@ -54,34 +39,16 @@ using ZALDETIA.AdministrativeUI;
 using ZALDETIA.AdministrativeUI.AdminPrefs;
 #endif
 
-using ZALDETIA.DealerVendor;
-using ZALDETIA.DealerVendor.DMSInterface;
 using WeltaRia.ProgrammingPoints;
-using ZALDETIA.HelperClasses.LineItemValidation;
-using WeltaRia.ClientApplication.Interfaces;
 using ZALDETIA.CenterpointUI;
-using ZALDETIA.DataAccess.ConfigService;
 
 #if Version11
-using LineItemControl;
-using CommonLibrary.Utility.Extensions;
-using ZALDETIA.CommonLibrary.QuoteInterfaces;
-using ZALDETIA.CommonLibrary.QuoteInterfaces.LineItems;
-using ZALDETIA.CommonLibrary.Serialization;
-using WeltaRia.QuoteInterfaces.Shared;
-using QuoteExport;
-using static ZALDETIA.ApplicationConfiguration.AppConfigurationInformation;
-using ZALDETIA.CenterpointUI.DataClasses;
-using DataQueueAppendage = ZALDETIA.BaseAdvSearch.DataQueueAppendage;
 #endif
 
 #if LargeTextControl
 #if (AUTO || ORDER || PKL || CT2024)
 using ZALDETIA.LargeTextControl;
 #else
-using ZALDETIA.Text;
-using ZALDETIA.MailMerge.Declaration;
-using ZALDETIA.MailMerge.Processor;
 #endif
 #endif
 
@@ -90,12 +57,9 @@ using ZALDETIA.TextBoxEx;
 using ZALDETIA.WindowControlSample;
 #endif
 #if TextBoxEx2
-using ZALDETIA.TextBoxEx2;
-using ZALDETIA.EditRichControl;
 #endif
 
 #if !NoCallEx
-using ZALDETIA.CallEx;
 #endif
 
 #if Version9BlackMountain
@@ -105,6 +69,7 @@ using ZALDETIA.POSClient;
 #if Version4
 using ZALDETIA.ReportDesigner;
 #endif
+using CommonLibrary = ZALDETIA.CommonLibrary;
 
 
 

@@ -1,22 +1,10 @@
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.Billing;
-using ZALDETIA.CenterpointFormResources;
-using ZALDETIA.ClientApplication;
-using ZALDETIA.Clipart;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Network;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.StatusNotifications;
-using ZALDETIA.ConfiguratorDataAccess.Vendor;
-using ZALDETIA.DataTransformationHelper;
-using ZALDETIA.Doc.Delivery;
 using ZALDETIA.HelperClasses;
-using ZALDETIA.HelperClasses.ColumnMapper;
-using WeltaRia.CenterpointResources;
 using WeltaRia.ProgrammingPoints;
+using WeltaRia.CenterpointResources;
 using ZALDETIA.Reporting;
-using ZALDETIA.Reporting.ViewModels;
-using ZALDETIA.SpecialOrder.ServicesProvision;
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
@@ -34,6 +22,9 @@ using System.Runtime.Remoting.Metadata.W3cXsd2001;
 using System.Security.AccessControl;
 using System.Threading;
 using System.Windows.Forms;
+using PerformanceData = ZALDETIA.CommonLibrary.PerformanceData;
+using ZALDETIA.CenterpointUI;
+using ZALDETIA.GeneralUI;
 
 namespace WeltaRia.ClientApplication
 {
@@ -266,7 +257,7 @@ namespace WeltaRia.ClientApplication
 			// point cancels the print.
 			if (oBeforePrintQuoteInfo.SaveQuote)
 			{
-				this.Current_SaveQuote(oQuote, true, true, true, false, false, false, false, false, false, true, true);
+				this.Current_SaveQuote(oQuote, true, true, true, false, false, false, false, false, false, true, true, QuoteSaveContext.NoContext);
 			}
 				
 			if (shouldCancel)
@@ -418,14 +409,14 @@ namespace WeltaRia.ClientApplication
 								oQuote.UserQuoteNumber = oQuote.QuoteNumber = AppObject.RemoteDataAccess.GetNextQuoteNumber();
 							}
 
-							if (!this.Current_SaveQuote(oQuote, false, true, true, true, true, true, false, alreadySaved))
+							if (!this.Current_SaveQuote(oQuote, false, true, true, true, true, true, false, alreadySaved, false))
 							{
 								return false;
 							}
 						}
 						else
 						{
-							if (!this.Current_SaveQuote(oQuote, false, true, true, true, true, false, false, alreadySaved))
+							if (!this.Current_SaveQuote(oQuote, false, true, true, true, true, false, false, alreadySaved, false))
 							{
 								return false;
 							}
@@ -742,14 +733,14 @@ namespace WeltaRia.ClientApplication
 
 									// A failed save of any quote stops the whole batch, leaving
 									// earlier quotes saved.
-									if (!this.Current_SaveQuote(cq.oCurrentOpenQuote, false, true, true, true, true, true, false, false))
+									if (!this.Current_SaveQuote(cq.oCurrentOpenQuote, false, true, true, true, true, true, false, false, false))
 									{
 										return false;
 									}
 								}
 								else
 								{
-									if (!this.Current_SaveQuote(cq.oCurrentOpenQuote, false, true, true, true, true, false, false, false))
+									if (!this.Current_SaveQuote(cq.oCurrentOpenQuote, false, true, true, true, true, false, false, false, false))
 									{
 										return false;
 									}

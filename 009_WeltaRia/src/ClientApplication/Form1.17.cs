@@ -7,37 +7,19 @@ using System.Runtime.InteropServices;
 using System.Globalization;
 using System.Threading;
 using System.Xml.Serialization;
-using ZALDETIA.ProgrammingPoints;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.Contacts;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.DataMaintenanceTables;
-using ZALDETIA.Workflow;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.ExtraPricing;
-using ZALDETIA.ZALDETIALib;
-using ZALDETIA.ZALDETIALib.Exceptions;
-using ZALDETIA.DealerVendor;
-using ZALDETIA.SpecialOrder;
-using ZALDETIA.IConfiguratorApp;
-using ZALDETIA.BaseQuoteHeader;
-using ZALDETIA.TalbeNor;
-using ZALDETIA.ManualUpgrade;
 using WeltaRia.ClientApplication.CustomUI;
 using WeltaRia.CenterpointQuoteControls;
-using WeltaRia.CenterpointResources;
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.LayoutPlus.LayoutTools;
+using WeltaRia.CenterpointResources;
 using ZALDETIA.UpdatePK;
 
-using WeltaRia.Quotation;
 using System.Runtime.CompilerServices;
 
-using CustomEventOperator = ZALDETIA.ApplicationObject.CustomEventWatcher.CustomEventOperator;
 
-using ZALDETIA.QuoteManagement.Authorization;
-using ZALDETIA.DocumentConstruction;
-using ZALDETIA.MringsPoc;
 using System.Data.SqlClient;
 
 

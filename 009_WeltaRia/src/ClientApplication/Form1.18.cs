@@ -15,14 +15,10 @@ using System.Security.Cryptography;
 using System.Diagnostics.Eventing.Reader;
 
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Quotation.DAO;
 using UTILMSMQ = ZALDETIA.CommonLibrary;
-using ZALDETIA.CustomUIFramework.CustomButtons;
 using ZALDETIA.HelperClasses;
 using ZALDETIA.LocalDataAccess;
-using ZALDETIA.UpdateLatestFilesPostUpdateLoaded;
 
-using GAIN.ParadigmPlus.WS;
 
 namespace WeltaRia.ClientApplication
 {

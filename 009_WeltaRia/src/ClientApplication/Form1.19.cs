@@ -9,37 +9,17 @@ using System.Linq;
 using System.Runtime.InteropServices;
 using System.Threading;
 using System.Windows.Forms;
-using ZALDETIA.PP.ExportForm;
-using ZALDETIA.PP.ImportForm;
-using ZALDETIA.ProductConfigurator.FullConfiguratorForm;
-using WeltaRia.CenterpointResources.Helpers;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.UserManagement;
-using ZALDETIA.CommonLibrary.AlternateProducts;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
-using WeltaRia.CenterpointResources;
-using WeltaRia.CenterpointResources.Interfaces;
-using WeltaRia.ChannelConnectionUtility;
-using WeltaRia.Contacts;
-using WeltaRia.Dealer;
-using WeltaRia.GeneralControls.Controls;
-using WeltaRia.MessageOfTheDay;
-using WeltaRia.PPCommon;
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.ProgrammingPoints.Permission;
-using WeltaRia.ResourceScheduling;
 using WeltaRia.SpecialOrder;
 using WeltaRia.ThreadManager;
-using WeltaRia.Utility;
-using WeltaRia.VendorPortal;
-using WeltaRia.VendorRemotes;
 using WeltaRia.WebCommon;
-using WeltaRia.Workflow;
+using WeltaRia.CenterpointResources;
 using ApplicationPreferences = ZALDETIA.ApplicationPrefs.ApplicationPrefs;
-using RecentlyOpenedQuoteInfo = WeltaRia.CenterpointResources.Helpers.RecentlyOpenedQuoteInfo;
-using WeltaRia.CenterpointResources.Helpers.DataTransferObject;
-using ZALDETIA.Proposal.Services;
+using QuoteInfo = ZALDETIA.IDataAccess.QuoteInfo;
 
 namespace WeltaRia.ClientApplication
 {
@@ -377,7 +357,7 @@ namespace WeltaRia.ClientApplication
 
             if (quoteID == Guid.Empty)
             {
-                AppObject.RemoteDataAccess.FindQuoteByDesignName(designName, ReadOnly, ref quoteID);
+                AppObject.RemoteDataAccess.FindQuoteByDesignName(designName, ReadOnly, out quoteID);
             }
 
             return quoteID;
@@ -422,7 +402,7 @@ namespace WeltaRia.ClientApplication
                     {
                         // A window saved as maximized comes back as a normal, centred window of
                         // default size rather than maximized at the saved bounds.
-                        if (AppObject.User.ApplicationPreferences.FormMainWindowState == ApplicationPreferences.FormWindowState.Maximized)
+                        if (AppObject.User.ApplicationPreferences.FormMainWindowState == FormWindowState.Maximized)
                         {
                             Size = DefaultFormSize;
                             StartPosition = FormStartPosition.CenterScreen;
@@ -435,7 +415,7 @@ namespace WeltaRia.ClientApplication
                             if (AppObject.AppConfig.RestoreCenterpointOnLaunch)
                             {
                                 WindowState = AppObject.User.ApplicationPreferences.FormMainWindowState;
-                                DesktopBounds = new Rectangle(AppObject.User.ApplicationPreferences.FormMainCoordinates.Left, AppObject.User.ApplicationPreferences.FormMainCoordinates.Top,
+                                DesktopBounds = new System.Drawing.Rectangle(AppObject.User.ApplicationPreferences.FormMainCoordinates.Left, AppObject.User.ApplicationPreferences.FormMainCoordinates.Top,
                                     AppObject.User.ApplicationPreferences.FormMainCoordinates.Width, AppObject.User.ApplicationPreferences.FormMainCoordinates.Height);
                             }
                         }

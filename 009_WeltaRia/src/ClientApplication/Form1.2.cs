@@ -3,9 +3,7 @@ using System.Drawing.Printing;
 using System.Windows.Forms;
 using System.Windows.Interop;
 
-using WeltaRia.UpdatePK;
 
-using AxSHDocVw;
 using TenTec.Windows.iGridLib;
 using ZALDETIA.HelperClasses;
 using ZALDETIA.LocalDataAccess;

@@ -5,23 +5,16 @@ using System.Resources;
 using System.Windows.Forms;
 
 using WeltaRia.ClientApplication.CustomUI;
-using ZALDETIA.DealerVendor.Process;
-using ZALDETIA.Testing;
-using ZALDETIA.UserLib;
-using ZALDETIA.Shell.VS.IConfigurator;
+using WeltaRia.CenterpointResources;
 using ZALDETIA.CustomUIFramework;
 using ZALDETIA.CustomUIFramework.Events;
-using ZALDETIA.ISpecialOrder;  
 using System.Runtime.InteropServices;
 using System.Threading;
-using WeltaRia.AdministrativeUI;
-using WeltaRia.Plugins;
-using WeltaRia.CenterpointResources;
-using Strings = WeltaRia.CenterpointResources.Strings;
 
 using ZALDETIA.CenterpointQuoteControls;
 using ZALDETIA.UpdatePKBusinessLogic;
-using WeltaRia.Update;
+using Strings = WeltaRia.CenterpointResources.Strings;
+using CommonLibrary = ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.ClientApplication
 {

@@ -6,41 +6,19 @@ using System.Runtime.InteropServices;
 using System.Security;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.OptionSetUtilityNameSpace;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.LogUtility;
-using WeltaRia.Admin;
-using WeltaRia.CenterpointResources;
 using WeltaRia.ClientApplication;
-using WeltaRia.Comm;
-using WeltaRia.CommLib;
 using WeltaRia.Forecasting;
-using WeltaRia.MyBuild;
-using WeltaRia.PricingOptions;
-using WeltaRia.PrintViewMan;
-using WeltaRia.ProgramOptions;
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.ProjectWarranty;
-using WeltaRia.QuoteExport;
-using WeltaRia.QuoteHeader;
-using WeltaRia.RemoteDataAccess.DataPackages;
-using WeltaRia.RemoteDataAccessSQL;
-using WeltaRia.RemoteDataAccessSQL.DataSources;
-using WeltaRia.Site;
 using WeltaRia.SpecialOrder;
 using WeltaRia.TouchQuote;
 using WeltaRia.Tracking;
-using WeltaRia.UpdatePK;
-using WeltaRia.UpdatePriceLib;
-using WeltaRia.UpdateQuote;
-using WeltaRia.UpdateQuoteDataVersion;
-using WeltaRia.UpdateQuoteDataVersionLib;
-using WeltaRia.UpdateQuoteDPRatingsLib;
-using WeltaRia.UpdateQuoteLib;
-using WeltaRia.UpdateQuotePartialUpdate;
 using WeltaRia.WebCommon;
+using WeltaRia.CenterpointResources;
+using ConfiguratorStruct = ZALDETIA.CommonLibrary.ConfiguratorStruct;
+using ParadigmPlus = WeltaRia;
 
 namespace WeltaRia.ClientApplication
 {
@@ -78,11 +56,11 @@ namespace WeltaRia.ClientApplication
 		
 			projectControl1.ResetQuoteLastUpdate += new ProjectControl.OnResetQuoteLastUpdateHandler(this.OnResetQuoteLastUpdate);
 			projectControl1.ResetQuoteLock += new ProjectControl.OnResetQuoteLockHandler(this.OnResetQuoteLock);
-			projectControl1.RenameProject += new WeltaRia.ClientApplication.ProjectControl.OnRenameProjectHandler (this.OnRenameProject);
+			projectControl1.RenameProject += new WeltaRia.ProjectControl.OnRenameProjectHandler (this.OnRenameProject);
 
-			projectControl1.PrintQuote += new WeltaRia.ClientApplication.ProjectControl.OnPrintQuoteHandler (this.PrintQuoteFromProjectControl);
-			projectControl1.SetQuoteCancelledStatus += new WeltaRia.ClientApplication.ProjectControl.OnSetQuoteCancelledStatusHandler (this.Form_SetQuoteCancelledStatus);
-			projectControl1.SetQuoteReadOnly += new WeltaRia.ClientApplication.ProjectControl.OnSetQuoteReadOnlyHandler (this.QuoteReadOnly);
+			projectControl1.PrintQuote += new WeltaRia.ProjectControl.OnPrintQuoteHandler (this.PrintQuoteFromProjectControl);
+			projectControl1.SetQuoteCancelledStatus += new WeltaRia.ProjectControl.OnSetQuoteCancelledStatusHandler (this.Form_SetQuoteCancelledStatus);
+			projectControl1.SetQuoteReadOnly += new WeltaRia.ProjectControl.OnSetQuoteReadOnlyHandler (this.QuoteReadOnly);
 			projectControl1.RemoveCertify +=new ProjectControl.OnRemoveCertifyHandler(RemoveCertify);
 			projectControl1.DownloadQuote += new ProjectControl.OnDownloadQuoteHandler(DownloadQuote);
 

@@ -14,8 +14,13 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.TerminalServer;
 using ZALDETIA.HelperClasses;
-using WeltaRia.CenterpointResources;
 using WeltaRia.ProgrammingPoints;
+using WeltaRia.CenterpointResources;
+using ZALDETIA.AutoloaderLib;
+using AutoloaderMgr = ZALDETIA.AutoloaderMgr;
+using Errorhandler = ZALDETIA.Errorhandler;
+using ConfiguratorTypes = ZALDETIA.CommonLibrary.ConfiguratorTypes;
+using ApplicationObject = ZALDETIA.ApplicationObject;
 
 namespace WeltaRia.ClientApplication
 {

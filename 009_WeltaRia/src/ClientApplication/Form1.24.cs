@@ -9,21 +9,14 @@ using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.TerminalServer;
 using DorroTo;
 using ZALDETIA.HelperClasses;
-using ZALDETIA.HelperClasses.ClientIntegrationHelpers;
 using ZALDETIA.HelperClasses.Resources;
-using ZALDETIA.HelperClasses.ResourcesManager;
-using ZALDETIA.HelperClasses.QuotationHelpers;
 using ZALDETIA.IDataAccess;
-using WeltaRia.CenterpointResources;
-using WeltaRia.IConfigurator;
+using static WeltaRia.IConfigurator;
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.QuoteObject;
 using WeltaRia.ThreadManager;
-using WeltaRia.UI.CentralResources;
 using WeltaRia.VersionInfo;
 using WeltaRia.WebCommon.Encryption;
-using ZALDETIASystems.LogUtility;
-using ZALDETIA.HelperClasses.ExtensionMethods;
+using WeltaRia.CenterpointResources;
 using System.Linq;
 using Strings = WeltaRia.CenterpointResources.Strings;
 
@@ -605,7 +598,7 @@ namespace WeltaRia.ClientApplication {
             //***** Next, Check to see if we are an offline user, then clear the error locally
             QuoteStatus oLocalQuoteStatus = AppObject.LocalDataAccess.GetQuoteStatus(gQuoteID);
             QuoteStatus oRemoteStatus = default(QuoteStatus);
-            if (AppObject.RemoteDataAccess.GetQuoteStatus(gQuoteID, ref oRemoteStatus) == WeltaRia.WebCommon.ReturnCodes.Success) {
+            if (AppObject.RemoteDataAccess.GetQuoteStatus(gQuoteID, out oRemoteStatus) == WeltaRia.WebCommon.ReturnCodes.Success) {
                 // When the server already holds a submitted order but the local copy is
                 // unsubmitted and dirty, clearing is refused so local edits are not lost. If the
                 // remote status cannot be read, nothing is cleared.

@@ -1,15 +1,14 @@
 using ZALDETIA.ApplicationPrefs;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.PerformanceData;
-using ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic;
+using static ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.DealerVendor;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.HelperClasses;
-using WeltaRia.CenterpointResources;
 using WeltaRia.ExtraPricing;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.SpecialOrder;
+using WeltaRia.CenterpointResources;
 using System;
 using System.Collections;
 using System.Globalization;

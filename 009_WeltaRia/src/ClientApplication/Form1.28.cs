@@ -11,78 +11,33 @@ using System.Security.Cryptography;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.ZALDETIAArrayList3;
-using ZALDETIA.CommonLibrary.BatchQuoteChecker;
+using static ZALDETIA.CommonLibrary.ZALDETIAArrayList3;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.Contacts;
-using ZALDETIA.ConfigurationReader;
 using ZALDETIA.CenterpointUI;
 using ZALDETIA.CenterpointQuoteControls;
-using ZALDETIA.DealerVendor;
-using ZALDETIA.ExceptionMessages;
-using ZALDETIA.DataAccess.DataSetHelpers;
 using ZALDETIA.HelperClasses;
-using ZALDETIA.HelperClasses.ExtendMessageManagerScreenHeight;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.CopyForManufacturer;
-using ZALDETIA.DataAccess.TenTec;
-using ZALDETIA.DataAccess.UpdatePK;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.LoadXMLQuote;
 using ZALDETIA.CallOldParadigm;
 using ZALDETIA.UserManagement;
-using ZALDETIA.DeleteSV;
-using ZALDETIA.DelimitedTextImport;
-using ZALDETIA.DelimitedTextExport;
-using ZALDETIA.QuoteManagementUI;
 using ZALDETIA.LocalDataAccess;
-using ZALDETIA.LicenseUpdate;
 using ZALDETIA.RemoteDataAccessSQL;
-using ZALDETIA.HelperClasses.HotKeys;
 
-using ZALDETIA.UpgradeManagement;
-using ZALDETIA.DBConversion;
 
 using TenTec.Windows.iGridLib;
 using ZALDETIA.GeneralUI;
-using ZALDETIA.CenterpointUI.QuoteListProvider;
-using ZALDETIA.CenterpointUI.QuoteListProvider.Drawings;
-using ZALDETIA.ISpecialOrder;
 
-using ZALDETIA.DataAccess.LIMHelpers;
-using ZALDETIA.HelperClasses.Mapping;
-using ZALDETIA.HelperClasses.LIMHelpers;
-using ZALDETIA.DataAccess.UpdatePK.LocatorTable;
-using ZALDETIA.DataAccess.UpdatePK.LocatorTable.POMapper;
 using ZALDETIA.RemoteDataAccess;
-using ZALDETIA.MetaObjDBWrapper;
+
+
+using WeltaRia.CustomImport;
+using WeltaRia.CenterpointResources;
 using ZALDETIA.CenterpointUI.Properties;
 
-using ZALDETIA.Workflow;
-using ZALDETIA.RemoteDataAccessSQLObjects;
-
-using WeltaRia.CenterpointResources;
-using WeltaRia.CustomImport;
-using ZALDETIA.VendorIntegration;
-using ZALDETIA.ViewsControl.ViewRelated;
-using ZALDETIA.Wavestream.EDIHelper;
-using ZALDETIA.ISpecificContact;
-using ZALDETIA.HelperClasses.Query.Searching;
-
-using ZALDETIA.TalbeNorInterface;
-using ZALDETIA.Quote;
-using ZALDETIA.DownloadUploadInterface;
-using ZALDETIA.IVendorRemoteInterface;
-using ZALDETIA.LoadXMLQuote.ExportImport;
-using ZALDETIA.DaltaRix;
-using ZALDETIA.FENMEROBatchers;
-using WeltaRia.ClientApplication.Events;
-using ZALDETIA.WTSWPFUserControls.BatchQuoteCheckerControls;
-using ZALDETIA.CenterpointUI.ViewModels.LineItem;
 using Form = System.Windows.Forms.Form;
-using ZALDETIA.Services;
-using ZALDETIA.UserManagement.UserClasses.PreferencesClasses.Structs;
-using ZALDETIA.ShippingIntegration;
+using AdministrativeUI = ZALDETIA.AdministrativeUI;
+using GeneralUI = ZALDETIA.GeneralUI;
 
 namespace WeltaRia.ClientApplication
 {
@@ -800,7 +755,7 @@ namespace WeltaRia.ClientApplication
             if (info.AppObject.User.Manufacturer)
                 ds = info.AppObject.RemoteDataAccessSQL.SumOfLineItems(info.ParentQuoteID, r);
             else
-                info.AppObject.RemoteDataAccess.SumOfLineItems(info.ParentQuoteID, r, out ds);
+                info.AppObject.RemoteDataAccess.SumOfLineItems(info.ParentQuoteID, r, ref ds);
 
             info.LISelectSetup.SQDs.Add(new GeneralUI.SQDColOriginalLineNumber());
             info.LISelectSetup.SQDs.Add(new GeneralUI.SQDColAvailableQuantity(ds));

@@ -7,7 +7,6 @@ using ZALDETIA.Contacts;
 using ZALDETIA.LocalDataAccess;
 using ZALDETIA.QuotePreferences;
 
-using CenterpointQuote = DorroTo.Centerpoint.Quote;
 
 namespace WeltaRia.ClientApplication {
 	partial class Form1 {

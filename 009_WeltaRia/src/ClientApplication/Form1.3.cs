@@ -5,7 +5,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using WeltaRia.CenterpointResources;
-using WeltaRia.Dealers;
 
 #endregion
 

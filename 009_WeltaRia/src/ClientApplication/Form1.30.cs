@@ -6,35 +6,18 @@ using System.Diagnostics;
 using System.Drawing;
 using System.Windows.Forms;
 using System.Runtime.Remoting;
-using ZALDETIA.Configurator;
 using DorroTo;
-using DorroTo.FormattedTextBox;
 using ZALDETIA.HelperClasses;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.DataAccess;
-using ZALDETIA.DataLayer;
-using ZALDETIA.DealerVendor;
 using ZALDETIA.GeneralUI;
-using ZALDETIA.GeneralUI.ResolveConflicts;
 using ZALDETIA.CenterpointQuoteControls;
 using ZALDETIA.RemoteDataAccess;
-using ZALDETIA.ResourceScheduling;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.ProjectUI;
-using ZALDETIA.SalesTools;
 using ZALDETIA.User;
-using ZALDETIA.UI;
 using ZALDETIA.AdministrativeUI;
-using CommonProgrammingPointParameters = WeltaRia.ProgrammingPoints.CommonProgrammingPointParameters;
-using ZALDETIA.CommonLibrary.PartSearchQuery;
 using Environment = System.Environment;
-using ZALDETIA.QueueProcessorManagement;
-using ZALDETIA.BinaryMessageManagement;
 using System.Data.SqlClient;
 using ZALDETIA.SchedulerNET;
-using ZALDETIA.Login;
-using WeltaRia.ClientApplication.SplashForm;
-using WeltaRia.ClientApplication.UnhandledExceptionDialog;
 
 namespace WeltaRia.ClientApplication
 {

@@ -16,16 +16,14 @@ using ZALDETIA.Errorhandler;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.HelperClasses;
 using ZALDETIA.IDataAccess;
-using ZALDETIA.ISpecialOrder;
 using WeltaRia.Properties;
-using WeltaRia.CenterpointResources;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.SplashScreen;
 using WeltaRia.ThreadManager;
 using WeltaRia.WebCommon;
+using WeltaRia.CenterpointResources;
 using ZALDETIA.CustomContactSearch;
 using ZALDETIA.UserManagement;
-using ZALDETIA.CenterpointQuoteExport;
 using ZALDETIA.CommonLibrary.DealerVendor;
 
 namespace WeltaRia.ClientApplication {
@@ -83,7 +81,7 @@ namespace WeltaRia.ClientApplication {
         // the user is offered a save instead, and integration does not start.
         if (m_oCQ[quote.QuotationID].eIsDirty == DirtyStatus.NotDirty && !isLocked) {
           int lockCode = 0;
-          ReturnCodes retValue = this.AppObject.RemoteDataAccess.IsQuoteLocked(quote.QuotationID, out lockCode);
+          ReturnCodes retValue = this.AppObject.RemoteDataAccess.IsQuoteLocked(quote.QuotationID, ref lockCode);
           // The lock code is read only when the call returns this code; on any other return
           // nothing is shown.
           if (retValue == ReturnCodes.BadProgram) {

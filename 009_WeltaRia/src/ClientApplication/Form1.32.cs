@@ -10,21 +10,12 @@ using ZALDETIA.Errorhandler;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.HelperClasses;
-using WeltaRia.CenterpointResources;
-using WeltaRia.Langgadgets;
-using WeltaRia.LocalDataAccess;
 using WeltaRia.ProgrammingPoints;
-using ZALDETIA.CommonUI;
+using WeltaRia.CenterpointResources;
 using ZALDETIA.IDataAccess;
-using ApplicationConfigData = ZALDETIA.CommonLibrary.ApplicationConfigData;
-using QuotationData = ZALDETIA.CommonLibrary.Quotation.QuotationData;
 using ZALDETIA.QuoteManagement;
-using WinFormsUI.Docking;
-using CenterpointQuoteControls;
-using ZALDETIA.CustomContactSearchInterface;
-using UpdateKP;
-using UpdateKPBusinessLogic;
 using ZALDETIA.CenterpointUI;
+using HelperClasses = ZALDETIA.HelperClasses;
 
 namespace WeltaRia.ClientApplication
 {

@@ -9,13 +9,9 @@ using System.Data;
 using ZALDETIA.AdministrativeUI;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationPrefs;
-using ZALDETIA.ExportManager;
 using ZALDETIA.HelperClasses;
 using ZALDETIA.PriceMods;
-using WeltaRia.CenterpointResources;
-using WeltaRia.CenterpointUI;
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.QuoteExport;
 using ZALDETIA.QuoteManagement;
 using WeltaRia.SpecialOrder;
 using WeltaRia.ThreadManager;
@@ -32,6 +28,8 @@ using ZALDETIA.FENMEROConnectivityTests;
 using WeltaRia.WebCommon;
 using WeltaRia.DaltaRix;
 using WeltaRia.TalbeNor;
+using WeltaRia.CenterpointResources;
+using ApplicationObject = ZALDETIA.ApplicationObject;
 namespace WeltaRia.ClientApplication
 {
    public partial class Form1 : System.Windows.Forms.Form
@@ -708,7 +706,7 @@ namespace WeltaRia.ClientApplication
          }
          FormMessaging frmMessaging = new FormMessaging(this.th.MessageDataAccess);
          frmMessaging.ShowDialog(this);
-         Form_UpdateTheUniverse(true);
+         Form_UpdateTheUniverse(true, false);
       }
 
       /// <summary>
@@ -726,7 +724,7 @@ namespace WeltaRia.ClientApplication
          ZALDETIA.CenterpointUI.UploadQuotes uploadQuotes = new ZALDETIA.CenterpointUI.UploadQuotes(this.Icon, AppObject, this.m_oProgrammingPoints);
          uploadQuotes.ShowDialog(this);
          this.th.CreateAndStartUploadQuoteThread();
-         Form_UpdateTheUniverse(false);
+         Form_UpdateTheUniverse(false, false);
       }
 
       /*******************************************************/
@@ -868,7 +866,7 @@ namespace WeltaRia.ClientApplication
             Cursor.Current = Cursors.WaitCursor;
             this.ImportChildrenAndParents(quoteID, CheckForRelatedQuotes, EnableCancel, LoadQuoteInfoOnly, UseQuoteCache, ref childParentPrompt, ref downloadInBackgroundForNonModal);
             //Updates the quote count, where clause, and so forth.
-            this.Form_UpdateTheUniverse(true);
+            this.Form_UpdateTheUniverse(true, false);
             Cursor.Current = Cursors.Default;
          }
 
@@ -947,7 +945,7 @@ namespace WeltaRia.ClientApplication
                   copiedFromCache = true;
                }
             }
-            else if (AppObject.RemoteDataAccess.GetQuoteLastUpdated(quoteID, out serverLastUpdated) == ReturnCodes.SUCCESS)
+            else if (AppObject.RemoteDataAccess.GetQuoteLastUpdated(quoteID, ref serverLastUpdated) == ReturnCodes.SUCCESS)
             {
                quote.LastServerUpdate = serverLastUpdated;
                if (AppObject.LocalDataAccess.LoadQuoteFromCache(ref quote, loadQuoteInfoOnly))

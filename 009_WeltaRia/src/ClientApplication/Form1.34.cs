@@ -11,75 +11,29 @@ using System.Text;
 using System.Threading;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.AutoloaderApp;
 using ZALDETIA.AutoloaderLib;
-using ZALDETIA.CenterpointQuoteExport;
-using ZALDETIA.CenterpointQuoteExport.CSV;
-using ZALDETIA.CenterpointQuoteExport.Excel;
 using ZALDETIA.CenterpointUI;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.CenterpointQuote;
-using ZALDETIA.CommonLibrary.DataStructures;
-using ZALDETIA.CommonLibrary.DataTables;
-using ZALDETIA.CommonLibrary.ExternalProductList;
-using ZALDETIA.CommonLibrary.ForeignClientConfiguration;
-using ZALDETIA.CommonLibrary.OrderHold;
 using ZALDETIA.CommonLibrary.PerformanceData;
+using PerformanceData = ZALDETIA.CommonLibrary.PerformanceData;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Quotation.ExternalItems;
-using ZALDETIA.CommonLibrary.Quotation.Item;
-using ZALDETIA.CommonLibrary.Quotation.ItemOrHeader;
-using ZALDETIA.CommonLibrary.Quoting;
-using ZALDETIA.CommonLibrary.Remote;
-using ZALDETIA.CommonLibrary.Remote.MachineLayout;
-using ZALDETIA.CommonLibrary.ServerQueueProcess.Data;
-using ZALDETIA.CommonLibrary.ServerQueueProcess.Queue;
-using ZALDETIA.CommonLibrary.Users;
 using ZALDETIA.Contacts;
 using ZALDETIA.CustomContactSearch;
-using ZALDETIA.DatabaseNormalization;
 using ZALDETIA.Errorhandler;
-using ZALDETIA.Errorhandler.CenterpointError;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.HelperClasses;
-using ZALDETIA.HelperClasses.Configurator;
-using ZALDETIA.IDataAccessLib;
-using ZALDETIA.ISpecialOrder;
-using ZALDETIA.ISpecialOrder.Orders;
-using ZALDETIA.IVendorAccessLib;
-using ZALDETIA.IVendorRemoteInterface;
-using ZALDETIA.LineItemLib;
-using ZALDETIA.LocalDC;
-using ZALDETIA.LogUtility;
-using ZALDETIA.MessageManagerData;
-using ZALDETIA.MessageManagerUI;
-using WeltaRia.Admin;
 
-using WeltaRia.CallOldParadigm;
-using WeltaRia.CenterpointResources;
-using WeltaRia.CenterpointUI.Controls;
-using WeltaRia.CenterpointUI.DataSet;
-using WeltaRia.ClientApplication.DeviceManager;
-using WeltaRia.Configurator;
-using WeltaRia.IInvoiceCreator;
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.QuoteManagement;
-using WeltaRia.Reporting.ExportManager;
-using WeltaRia.Reporting.ExportManager.ExcelExport;
-using WeltaRia.Reporting.ExportManager.PdfExport;
+using WeltaRia.CenterpointResources;
 using ZALDETIA.RemoteDataAccessSQL;
-using ZALDETIA.ResourceSchedulingClient;
-using ZALDETIA.SpecialOrders;
 using ZALDETIA.StockUnitManagement;
-using ZALDETIA.TextControl;
 using ZALDETIA.UserManagement;
-using ZALDETIA.UserManagement.Common;
-using ZALDETIA.Workflow;
 using Microsoft.Win32;
 using IWin32Window = System.Windows.Forms.IWin32Window;
+using AdministrativeUI = ZALDETIA.AdministrativeUI;
+using ConfiguratorTypes = ZALDETIA.CommonLibrary.ConfiguratorTypes;
 
-using QuoteExport = ZALDETIA.CommonLibrary.CenterpointQuote.QuoteExport;
 
 
 namespace WeltaRia.ClientApplication {
@@ -132,7 +86,7 @@ namespace WeltaRia.ClientApplication {
                     // The timing wraps only the save call, so the performance record measures the
                     // save itself.
                     DateTime dt1 = DateTime.Now;
-                    Current_SaveQuote(m_oQuoteControl.CurrentQuote, true, true, true, true, true, false, true, false, false, false, false);
+                    Current_SaveQuote(m_oQuoteControl.CurrentQuote, true, true, true, true, true, false, true, false, false, false, false, QuoteSaveContext.NoContext);
                     AppObject.InsertPerformanceRecordTimed(dt1, DateTime.Now, PerformanceData.TimedInfoOperation.QuoteSave, true, ConfiguratorTypes.Unspecified);                    
                     return true;
                 }
@@ -375,7 +329,7 @@ namespace WeltaRia.ClientApplication {
                 return;
             }
             else {
-                VerifyLatestPKVersion(null);
+                VerifyLatestPKVersion(null, true);
             }
 
             //Show the testing form
@@ -420,7 +374,7 @@ namespace WeltaRia.ClientApplication {
                 return;
             }
             else {
-                VerifyLatestPKVersion(null);
+                VerifyLatestPKVersion(null, true);
 
                 Form sku_config = new frmManageStockUnits(this.AppObject);
                 sku_config.Icon = this.Icon;

@@ -10,7 +10,6 @@ using Microsoft.Win32;
 using System.Collections.Generic;
 using System.Text;
 
-using SHDocVw;
 using ZALDETIA.AdvancedSearch;
 using ZALDETIA.CallOldParadigm;
 using ZALDETIA.CenterpointQuoteControls;
@@ -18,40 +17,19 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.AdvancedSearch;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CustomUIFramework;
-using ZALDETIA.DataAccessLayer;
-using ZALDETIA.DealerVendor.DataAccessLocal;
-using ZALDETIA.DealerVendor.DataAccessRemote;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.LocalDataAccess;
-using ZALDETIA.OtherApplicationMenuItem;
 using WeltaRia.DaltaRix;
 using WeltaRia.TalbeNor;
-using WeltaRia.CenterpointResources;
-using WeltaRia.User;
-using ZALDETIA.QuoteManagement.DataClass;
-using ZALDETIA.QuoteManagement.UI;
 using ZALDETIA.RemoteDataAccess;
-using WeltaRia.EID;
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.QuoteFileServices;
 using WeltaRia.WebCommon;
-using WeltaRia.WelcomeScreen;
-using ZALDETIA.ResourceScheduling.Business;
-using ZALDETIA.ResourceScheduling.DataClass;
-using ZALDETIA.ResourceScheduling.UI;
-using ZALDETIA.WelcomeScreen;
+using WeltaRia.CenterpointResources;
 namespace WeltaRia.ClientApplication {
     /// <summary>
     /// Summary description for Form1.
     /// </summary>
     public partial class Form1 : System.Windows.Forms.Form {
-        private AProgrammingPoints m_oProgrammingPoints;
-        private ZALDETIA.ApplicationObject.clsApplicationObject AppObject;
-        private Dictionary<Guid, CurrentQuote> m_oCQ;
-        private SimpleQuoteOperations oSQO;
-        private System.Collections.Generic.List<Guid> m_alDownloadQuotes;
-        private ProjectControl projectControl1;
-        private QuoteControl m_oQuoteControl;
         private bool DownloadAllQuotesForFolderUpdate(ReasonForLocalDownloadMessage updateMode, bool onLogin) {
             bool lRetVal = false;
             string stringComparison = "";
@@ -356,7 +334,7 @@ namespace WeltaRia.ClientApplication {
                     Guid QuoteID = new Guid(f.Value);
                     DateTime lastUpdatedRemote = DateTime.MinValue;
                     DateTime lastUpdatedLocal = DateTime.MinValue;
-                    AppObject.RemoteDataAccess.GetQuoteLastUpdated(QuoteID, out lastUpdatedRemote);
+                    AppObject.RemoteDataAccess.GetQuoteLastUpdated(QuoteID, ref lastUpdatedRemote);
                     lastUpdatedLocal = AppObject.LocalDataAccess.GetLastUpdateTime(QuoteID);
                     // The comparison is strict, so equal timestamps are not downloaded.
                     if (lastUpdatedRemote > lastUpdatedLocal)
@@ -379,7 +357,7 @@ namespace WeltaRia.ClientApplication {
                     Guid QuoteID = new Guid(f.Value);
                     DateTime lastUpdatedRemote = DateTime.MinValue;
                     DateTime lastUpdatedLocal = DateTime.MinValue;
-                    AppObject.RemoteDataAccess.GetQuoteLastUpdated(QuoteID, out lastUpdatedRemote);
+                    AppObject.RemoteDataAccess.GetQuoteLastUpdated(QuoteID, ref lastUpdatedRemote);
                     lastUpdatedLocal = AppObject.LocalDataAccess.GetLastUpdateTime(QuoteID);
                     if (lastUpdatedRemote > lastUpdatedLocal)
                         m_alDownloadQuotes.Add(QuoteID);
@@ -411,7 +389,7 @@ namespace WeltaRia.ClientApplication {
                     Guid QuoteID = new Guid(fID.Value);
                     DateTime lastUpdatedRemote = DateTime.MinValue;
                     DateTime lastUpdatedLocal = DateTime.MinValue;
-                    AppObject.RemoteDataAccess.GetQuoteLastUpdated(QuoteID, out lastUpdatedRemote);
+                    AppObject.RemoteDataAccess.GetQuoteLastUpdated(QuoteID, ref lastUpdatedRemote);
                     lastUpdatedLocal = AppObject.LocalDataAccess.GetLastUpdateTime(QuoteID);
                     // A shell goes into both lists only when the server copy is newer, so the two
                     // lists stay in step.
@@ -440,7 +418,7 @@ namespace WeltaRia.ClientApplication {
                     Guid QuoteID = new Guid(f.Value);
                     DateTime lastUpdatedRemote = DateTime.MinValue;
                     DateTime lastUpdatedLocal = DateTime.MinValue;
-                    AppObject.RemoteDataAccess.GetQuoteLastUpdated(QuoteID, out lastUpdatedRemote);
+                    AppObject.RemoteDataAccess.GetQuoteLastUpdated(QuoteID, ref lastUpdatedRemote);
                     lastUpdatedLocal = AppObject.LocalDataAccess.GetLastUpdateTime(QuoteID);
                     if (lastUpdatedRemote > lastUpdatedLocal)
                         m_alDownloadQuotes.Add(QuoteID);

@@ -13,58 +13,30 @@ using ZALDETIA.CenterpointUI;
 using GeneralUI = ZALDETIA.GeneralUI;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Presentation;
-using ZALDETIA.CommonLibrary.DataStructures;
-using ZALDETIA.CommonLibrary.Pricing;
+using static ZALDETIA.CommonLibrary.Pricing;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.PerformanceData;
-using ZALDETIA.CommonLibrary.PatternKey;
-using ZALDETIA.CommonLibrary.System;
-using ZALDETIA.CommonLibrary.Barcode;
 using ZALDETIA.CommonLibrary.Scheduling;
 
 using ZALDETIA.HelperClasses;
-using ZALDETIA.HelperClasses.GridHelper;
-using ZALDETIA.HelperClasses.Documents;
-using ZALDETIA.HelperClasses.BarcodeTicketing.Utils;
-using ZALDETIA.HelperClasses.BarcodeTicketing.Forms;
-using ZALDETIA.HelperClasses.Logging;
-using ZALDETIA.HelperClasses.LogIntegration;
-using ZALDETIA.HelperClasses.PurchaseOrders;
-using ZALDETIA.HelperClasses.ANSI_X12_Lib;
-using Localization = ZALDETIA.HelperClasses.Localization;
-using Forms = ZALDETIA.HelperClasses.Forms;
 
 using ZALDETIA.LocalDataAccess;
 
-using ZALDETIA.DealerVendor;
 
-using WeltaRia.DAN;
-using WeltaRia.AppPrefs;
-using WeltaRia.Service;
-using WeltaRia.Localization;
-using WeltaRia.Reports;
-using WeltaRia.Contact;
-using WeltaRia.Order;
-using WeltaRia.QuoteMangementCommon;
-using WeltaRia.Workflow;
 
-using WeltaRia.VendorRemote;
-using WeltaRia.Public;
 
-using ZALDETIA.ResourceScheduling;
 
-using WeltaRia.Accounting;
 using Common = WeltaRia.Common;
+using HelperClasses = ZALDETIA.HelperClasses;
+using IDataAccess = ZALDETIA.IDataAccess;
+using CommonLibrary = ZALDETIA.CommonLibrary;
+using ApplicationObject = ZALDETIA.ApplicationObject;
+using UpdatePK = ZALDETIA.UpdatePK;
+using ParadigmPlus = WeltaRia;
 
-using SchedulingIntegrationPoint = WeltaRia.ProgrammingPoints.SchedulingIntegrationPoint;
-using QuoteItemLayout = WeltaRia.ProgrammingPoints.QuoteItemLayout;
 
-using Export = ZALDETIA.QuoteExportManagement.QuoteExport.PublicExportMethods;
 
-using ZALDETIA.FENMEROMaintenanceWatcherThread.FENMEROMaintenanceWatcherThreadClient;
 
-using ZALDETIA.Workflow.PublicClassesAndMethods;
 
 namespace WeltaRia.ClientApplication
 {

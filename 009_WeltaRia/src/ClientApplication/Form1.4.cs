@@ -6,43 +6,14 @@ using System.Runtime.Remoting;
 using System.Windows.Forms;
 
 using ZALDETIA.Contacts;
-using WeltaRia.CenterpointQuoteControls.AttributeNodes;
-using WeltaRia.CenterpointResources;
-using WeltaRia.CenterpointUI;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationConfiguration.CustomProcess;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.HelperClasses;
-using ZALDETIA.Interface;
-using ZALDETIA.Interface.Contact.Search;
-using ZALDETIA.Interface.SpecialOrder;
-using ZALDETIA.InterfaceLoader;
-using ZALDETIA.LogUtility;
-using ZALDETIA.PresentationLayer.ReportInterface;
-using WeltaRia.ClientApplication.Core;
-using WeltaRia.ClientApplication.LineItemView;
-using WeltaRia.ClientApplication.ProductInfoView;
-using WeltaRia.ClientApplication.BrandFiltering;
-using WeltaRia.ClientApplication.ClientPricingView;
-using WeltaRia.ClientApplication.BaseAdvancedSearch;
-using WeltaRia.ClientApplication.ClientTaxes;
-using WeltaRia.ClientApplication.CPProductKnowledge;
-using WeltaRia.ClientApplication.ClientSelection;
-using WeltaRia.ClientApplication.QuoteHeaderView;
-using WeltaRia.ClientApplication.CustomProcessWorkFlow;
-using WeltaRia.ClientApplication.SpecialOrder;
-using WeltaRia.ClientApplication.ServerNoteDisplay;
-using WeltaRia.ClientApplication.VersionFiltering;
 
 using WeltaRia.ProgrammingPoints;
-using ZALDETIA.SpecialOrderController;
-using ZALDETIA.UpdatePKBuilder.Core;
-using GeneralUI;
-using LineItemControl.TouchTime;
-using User;
-using UpdatePKBackgroundService = ZALDETIA.UpdatePKService.UpdatePKBackgroundService;
-using ShortReasonCodeForm = ZALDETIA.EPP.ClientApplication.QuoteExport.ShortReasonCodeForm;
+using WeltaRia.CenterpointResources;
 
 namespace WeltaRia.ClientApplication
 {

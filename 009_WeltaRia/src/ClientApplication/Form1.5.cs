@@ -11,28 +11,14 @@ using System.Windows.Forms;
 using System.Globalization;
 using System.Linq;
 using System.Threading;
-using WebServicesCommon;
-using IConfigurator;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.LocalDataAccess;
 using ZALDETIA.ApplicationObject;
-using BaseAdvancedSearch;
-using DealerVendor;
 using ZALDETIA.Contacts;
-using Company = ZALDETIA.Common.Company;
-using LineItemControl = ZALDETIA.CenterpointUtilities.Controls.LineItemControl;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.Log;
-using WeltaRia.LIMCopy;
 using WeltaRia.ThreadManager;
 using ZALDETIA.CommonLibrary.Quotation;
-using QuoteManagement;
-using QuoteManagement.Controls;
-using BaseQuoteHeader;
-using ISpecialOrder;
-using CanvasPreview;
-using QuoteSettingsAndView;
-using CenterpointQuoteControls;
 using LogUtility = WeltaRia.Log.LogUtility;
 
 namespace WeltaRia.ClientApplication
@@ -563,8 +549,8 @@ namespace WeltaRia.ClientApplication
                             string configuratorPreferences = string.Empty;
                             // The preference strings start empty, so if the read leaves them
                             // unchanged, the hash codes of empty strings are logged.
-                            clsDataAccessStatic.GetConfiguratorPreferencesGlobalChanges(dir + "\\Centerpoint.mdb", new Guid("201891C3-47B7-4B32-926F-68FA57E4834F"), ref configuratorGlobalChanges,
-                                ref configuratorPreferences);
+                            clsDataAccessStatic.GetConfiguratorPreferencesGlobalChanges(dir + "\\Centerpoint.mdb", new Guid("201891C3-47B7-4B32-926F-68FA57E4834F"), out configuratorGlobalChanges,
+                                out configuratorPreferences);
 
                             // Only hash codes are written to the log, not the preference text.
                             // They are meant to be compared between logins.

@@ -9,48 +9,15 @@ using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Database;
-using ZALDETIA.CommonLibrary.Configurator;
-using ZALDETIA.CommonLibrary.DiscountItems;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.User;
-using ZALDETIA.SpecialOrder;
 using ZALDETIA.Contacts;
 using ZALDETIA.LocalDataAccess;
-using ZALDETIA.DealerVendor;
-using WeltaRia.AdvancedSearch;
-using WeltaRia.ClientApplication.Properties;
-using WeltaRia.CommonHelperClasses;
-using WeltaRia.CommonUI;
-using WeltaRia.Controls;
-using WeltaRia.CustomQuoteControl;
-using WeltaRia.CustomUIFramework;
-using WeltaRia.DataQuickEntry.DataGridImport;
-using WeltaRia.Database;
-using WeltaRia.DSRemoteData;
-using WeltaRia.Dynamics;
-using WeltaRia.Forms;
-using WeltaRia.Interfaces;
-using WeltaRia.Interfaces.ContactSearch;
-using WeltaRia.Interfaces.InvoiceCreator;
-using WeltaRia.Interfaces.NewVersion;
-using WeltaRia.Interfaces.PrefsGlobalChanges;
-using WeltaRia.Interfaces.Reports;
-using WeltaRia.PartsSystem.LookupData;
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.QuoteCreator;
-using WeltaRia.QuoteExport;
-using WeltaRia.QuoteHeader;
-using WeltaRia.QuoteHeader.Utilities;
-using WeltaRia.QuoteWorkflow;
-using WeltaRia.RemoteDataAccess;
-using WeltaRia.RemoteDataAccessSQL;
-using WeltaRia.Shared;
 using WeltaRia.TalbeNor;
-using WeltaRia.WinForm.Utilities;
-using DorroTo.LineItemControl;
 using WeltaRia.CenterpointResources;
+using DorroTo.LineItemControl;
 
 namespace WeltaRia.ClientApplication
 {
@@ -1052,7 +1019,7 @@ namespace WeltaRia.ClientApplication
                     programpoints.RunningPreload = true;
                     frmpreload.Initialize(appobject, programpoints, resx);
                     frmpreload.Enabled = false;
-                    frmpreload.DesktopBounds = new Rectangle(-10000, -10000, 1000, 1000);
+                    frmpreload.DesktopBounds = new System.Drawing.Rectangle(-10000, -10000, 1000, 1000);
                     frmpreload.DesktopLocation = new Point(-10000, -10000);
                     if (!frmpreload.IsHandleCreated)
                     {

@@ -10,7 +10,6 @@ using System.Drawing.Printing;
 using System.Windows.Forms;
 using System.Runtime.InteropServices;
 using System.Runtime.Remoting;
-using System.Runtime.Remoting.Hosting;
 using System.Runtime.Remoting.Lifetime;
 using System.Security.Principal;
 using System.Reflection;
@@ -20,48 +19,19 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary.PerformanceData;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.TerminalServer;
+using ZALDETIA.RemoteDataAccess;
 using ZALDETIA.Contacts;
 using ZALDETIA.CustomUIFramework.Events;
-using AxSHDocVw;
-using WeltaRia.ExportManager.Core.Zip;
-using WeltaRia.ApplicationConfiguration;
-using WeltaRia.BaseAdvancedSearch;
 using WeltaRia.ClientApplication.CustomUI;
-using WeltaRia.ClientApplication.QuoteManagement;
-using WeltaRia.ClientApplication.UpdatePK;
-using WeltaRia.CommonUI;
-using WeltaRia.CommonUI.Quote;
-using WeltaRia.CommonUI.Quote.QuoteOperations;
-using WeltaRia.DealerEDI;
-using WeltaRia.IBtrieveWebAccessCommon;
-using WeltaRia.IConnector.ISearch;
-using WeltaRia.IDataAccess;
-using WeltaRia.IDataAccess.BaseClasses;
-using WeltaRia.IDataAccess.LocalDataObjects;
-using WeltaRia.IDataAccess.POCOData;
-using WeltaRia.IDataAccess.RemoteDataObjects;
-using WeltaRia.IReportInterface;
-using WeltaRia.IVendorRemoteInterface.Events;
-using WeltaRia.IVendorRemoteInterface.Vendor;
 using WeltaRia.Log;
-using WeltaRia.Prefs.GlobalChanges;
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.ReportManager.POCO;
-using WeltaRia.RMPManager;
-using WeltaRia.ExtendableQuestionSearch;
 using WeltaRia.SpecialOrder;
 using WeltaRia.ThreadManager;
 using WeltaRia.WebCommon;
-using WeltaRia.FENMEROCommon;
 using WeltaRia.UI;
-using WeltaRia.User;
-
-using CenterpointQuoteControlsLib_Net;
-using TextControlLib;
-using TenTec.Windows.iGridLib;
 using WeltaRia.CenterpointResources;
-using WeltaRia.QuoteExport;
-using WeltaRia.BaseQuoteHeader.Common;
+
+using TenTec.Windows.iGridLib;
 
 namespace WeltaRia.ClientApplication
 {
@@ -449,7 +419,7 @@ namespace WeltaRia.ClientApplication
 
                     if (AppObject != null)
                     {
-                        AppObject.User.ApplicationPreferences.FormMainCoordinates = new Rectangle(Left, Top, Width, Height);
+                        AppObject.User.ApplicationPreferences.FormMainCoordinates = new System.Drawing.Rectangle(Left, Top, Width, Height);
                         AppObject.User.ApplicationPreferences.FormMainWindowState = WindowState;
                         if (splitter1.Visible)
                             AppObject.User.ApplicationPreferences.ProjectControlSplitterPosition = splitter1.SplitPosition;

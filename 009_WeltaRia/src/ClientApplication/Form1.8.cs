@@ -11,29 +11,21 @@ using ZALDETIA.CallOldParadigm;
 using ZALDETIA.CenterpointQuoteControls;
 using ZALDETIA.CenterpointUI;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Activities;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.Contacts;
-using ZALDETIA.DealerVendor;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.HelperClasses;
-using ZALDETIA.HelperClasses.PresentationForm;
-using ZALDETIA.HelperClasses.SpannedProgressBar;
 using ZALDETIA.LocalDataAccess;
-using ZALDETIA.LogUtility;
 using WeltaRia.ProgrammingPoints;
-using ZALDETIA.Quotation;
-using ZALDETIA.QuoteExport;
 using ZALDETIA.QuoteManagement;
 using ZALDETIA.QuotePreferences;
 using ZALDETIA.RemoteDataAccessSQL;
-using ZALDETIA.SpecialOrder;
-using ZALDETIA.Workflow;
-using ZALDETIA.FENMEROMaintenanceWatcherThread;
 using ZALDETIA.User;
 
-using FENMEROMaintenanceWatcherThread;
 using System.Linq;
+using PerformanceData = ZALDETIA.CommonLibrary.PerformanceData;
+using CommonLibrary = ZALDETIA.CommonLibrary;
+using Contacts = ZALDETIA.Contacts;
 
 namespace WeltaRia.ClientApplication
 {
@@ -822,7 +814,7 @@ namespace WeltaRia.ClientApplication
 					List<ZALDETIA.CommonLibrary.Brands.PKBrandDependencies> oMissingDependencies;
 
 					//Queue the main PK when its folder is missing
-					if (!AppObject.LocalDataAccess.PKFolderExists(oConfigurator.ConfiguratorID, oConfigurator.PKVersion, Brands, RespectUserBrandAccess, ref oDummy, false))
+					if (!AppObject.LocalDataAccess.PKFolderExists(oConfigurator.ConfiguratorID, oConfigurator.PKVersion, Brands, RespectUserBrandAccess, out oDummy, false))
 					{
 						PKDownloadInfo oItem = new PKDownloadInfo();
 						oItem.PKNumber = oConfigurator.PKVersion;

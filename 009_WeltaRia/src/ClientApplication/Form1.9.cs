@@ -7,8 +7,8 @@ using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.IDataAccess;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.WebCommon;
-using ZALDETIA.HelperClasses;
 using WeltaRia.CenterpointResources;
+using ZALDETIA.HelperClasses;
 using ZALDETIA.CommonLibrary.PerformanceData;
 
 namespace WeltaRia.ClientApplication
@@ -128,7 +128,7 @@ namespace WeltaRia.ClientApplication
                     lLID.AddRange(AppObject.LocalDataAccess.GetDeletedLineItemMasterIDS(gQuoteID));
 
                     //compare old/new ids
-                    rc = AppObject.RemoteDataAccess.ValidLineItemMasterIDS(gQuoteID, lLID, ref bIncludesDeletedLines);
+                    rc = AppObject.RemoteDataAccess.ValidLineItemMasterIDS(gQuoteID, lLID, out bIncludesDeletedLines);
                     // make sure this doesn't fail because the quote is locked
                     if (rc == ReturnCodes.Success)
                     {
@@ -448,7 +448,7 @@ namespace WeltaRia.ClientApplication
                             oQuote.ChildType, oQuote.Cancled, oQuote.ReadOnly,
                             Convert.ToBoolean(oQuote.WasCertified), oQuote.WorkflowQueueQuoteStatus,
                             oQuote.SpecialOrderOwnerUserID, oQuote.FirstOrderDate, QuoteHelper.AllPOLinesAreInvoiced(oQuote),
-                            QuoteHelper.QuoteIsWarrantyOrder(oQuote), out sMessage, out sCaption);
+                            QuoteHelper.QuoteIsWarrantyOrder(oQuote), ref sMessage, ref sCaption);
 
                 // Set only on the engineering-review path, where the lock is not UserOpened or a
                 // processing lock.
@@ -589,7 +589,7 @@ namespace WeltaRia.ClientApplication
                     string lockReadableText = "";
                     // Only lockReadableText is filled here and it is not used; the call's return
                     // value is also ignored.
-                    AppObject.RemoteDataAccess.GetQuoteLock(oQuote.QuotationID, AppObject.User.UserID, out lockReadableText);
+                    AppObject.RemoteDataAccess.GetQuoteLock(oQuote.QuotationID, AppObject.User.UserID, ref lockReadableText);
                 }
             }
 

@@ -10,31 +10,18 @@ using System.Drawing;
 using System.Threading;
 using System.Reflection;
 using ZALDETIA.GeneralUI;
-using ZALDETIA.DataServices;
 using ZALDETIA.AutoloaderLib;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.XPathServices;
 using WeltaRia.ThreadManager;
-using ZALDETIA.Files;
-using ZALDETIA.LocalFile.Logging;
 using ZALDETIA.HelperClasses;
 using System.Runtime.Remoting;
-using WeltaRia.User;
-using ZALDETIA.Services.MassTransit;
-using ZALDETIA.ClientDataAccess.CommonUIWebServices;
-using WeltaRia.Versioning;
-using WeltaRia.ApplicationConfiguration;
 using WeltaRia.ProgrammingPoints;
 using System.Threading.Tasks;
 using ZALDETIA.WorkflowProject;
-using ZALDETIA.LogUtility;
-using CallOldParadigm;
-using ZALDETIA.ArchitechPro.MassTransitCommon;
-using ZALDETIA.Parameterization.Configuration;
-using ZALDETIA.Workflow;
 using DorroTo;
 using System.ServiceModel;
+using HelperClasses = ZALDETIA.HelperClasses;
 
 namespace WeltaRia.ClientApplication
 {
@@ -342,55 +329,6 @@ namespace WeltaRia.ClientApplication
 			this.th = new WeltaRia.ThreadManager.ThreadManager();
 		}
 
-		private void Form1_Load(object sender, EventArgs e)
-		{
-			// register messagebus for sql
-			RemoteDataAccessSQL.RegisterForOutboundMessages();
-
-			try
-			{
-				// In cold start mode the toolbar and menus are refreshed with no quote before
-				// ExecuteColdStart runs, so the buttons reflect the empty state.
-				ShowQuotePanel(m_bIsColdStartHelper);
-				if (m_bIsColdStartHelper == true)
-				{
-					this.m_oQuoteControl.RefreshToolBarAndMenuItems(null);
-					this.m_oQuoteControl.ExecuteColdStart();
-				}
-				// Plug-ins load before SetLeadTimeForHostedAppVisibility, so plug-in toolbar items
-				// are already in toolBar1 when the hosted-app visibility rules run.
-				LoadPlugins();
-				SetLeadTimeForHostedAppVisibility();
-				
-				/* start any backingground threads now */
-				_StartBackgroundTasks();
-
-				// For an order integration download, the quote must be loaded from file before the
-				// Start Workflow click, because the click acts on the quote that was just loaded.
-				if(clsApplicationObject.IsOrderIntegrationDownload)
-				{
-					DowwnloadQuoteFromFile();
-					this.toolBarButtonStartWorkflow.PerformClick();
-				}
-
-                // The title is set after plug-ins and startup programming points have run, so the
-                // configured title is the one left showing.
-                if (AutoloaderCenterpointLib.QuotingAppSettingsFactory.QuotingAppSettings.IsCustomTitleBarEnabled)
-                    this.Text = AutoloaderCenterpointLib.QuotingAppSettingsFactory.QuotingAppSettings.CenterpointCustomTitle;
-                else
-                    this.Text = AutoloaderCenterpointLib.QuotingAppSettingsFactory.QuotingAppSettings.CenterpointDefaultTitle;
-            }
-			catch (Exception oEx)
-			{
-				ExceptionLogging oExLog = new ExceptionLogging();
-				oExLog.WriteErrorLogEntry(oEx, "Application Load Exception", System.Diagnostics.TraceEventType.Warning);
-			}
-
-            // Removing the handler before adding it keeps exactly one subscription, even if Load
-            // runs more than once on the static ToolStripManager event.
-            ToolStripManager.RendererChanged -= _ToolStripManager_RendererChanged;
-            ToolStripManager.RendererChanged += _ToolStripManager_RendererChanged;
-        }
 
         /// <summary>
         /// When the renderer changes, the quote header control is re-added to the first panel and
@@ -644,11 +582,6 @@ namespace WeltaRia.ClientApplication
 
 		#region UnInit
 
-		override protected void Dispose( bool disposing )
-		{
-
-            base.Dispose(disposing);
-		}
 
         private ToolStripButton toolBarButtonCustomIntegration;
         private VendorRemoteHost m_oVendorHost;

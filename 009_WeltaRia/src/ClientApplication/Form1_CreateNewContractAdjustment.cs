@@ -8,38 +8,23 @@ using System.Windows.Forms;
 using ZALDETIA.Contacts;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Reporting;
-using ZALDETIA.CommonLibrary.SpecialOrder;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.HelperClasses;
 using ZALDETIA.LocalDataAccess;
 using ZALDETIA.GeneralUI;
-using ZALDETIA.GeneralUI.SpecialOrder;
 using WeltaRia.SpecialOrder;
 
-using ZALDETIA.WebServiceCommon;
-using ZALDETIA.WorkflowDataAccess;
-using ZALDETIA.UIMessageLogging;
-using ZALDETIA.LogUtility;
-using ZALDETIA.LocationServices;
-using ZALDETIA.DealerNetwork;
 
 using ZALDETIA.CenterpointUI;
 
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.ProductStructure;
-using ZALDETIA.ProductStructure.Constraints;
 
 using ZALDETIA.RemoteDataAccessSQL;
-using ZALDETIA.RemoteDataAccessSQL.vwQueryResults;
 
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.ProgrammingPoints.vwDataAccess;
-using WeltaRia.ProgrammingPoints.vwResults;
-
-using WeltaRia.Watchers;
-
 using WeltaRia.CenterpointResources;
+
+
 
 namespace WeltaRia.ClientApplication
 {

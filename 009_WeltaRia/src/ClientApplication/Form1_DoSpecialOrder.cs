@@ -9,23 +9,18 @@ using ZALDETIA.ApplicationConfiguration;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Reporting;
-using ZALDETIA.CommonLibrary.SpecialOrder;
 
 using ZALDETIA.Contacts;
 
-using ZALDETIA.DealerNetwork;
 
 using ZALDETIA.HelperClasses;
 using WeltaRia.ProgrammingPoints;
-using ZALDETIA.WebServiceCommon;
 
 using ZALDETIA.RemoteDataAccessSQL;
-using ZALDETIA.RemoteDataAccessSQL.vwQueryResults;
 
 using WeltaRia.SpecialOrder;
-
 using WeltaRia.CenterpointResources;
+
 
 namespace WeltaRia.ClientApplication {
 	public partial class Form1 {

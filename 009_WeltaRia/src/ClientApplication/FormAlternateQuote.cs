@@ -2,11 +2,11 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.HelperClasses;
-using WeltaRia.CenterpointResources;
 
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
+using WeltaRia.CenterpointResources;
 
 namespace WeltaRia.ClientApplication
 {

@@ -1,8 +1,8 @@
 using ZALDETIA.ApplicationObject;
-using WeltaRia.CenterpointResources;
 using System;
 using System.ComponentModel;
 using System.Windows.Forms;
+using WeltaRia.CenterpointResources;
 
 namespace WeltaRia.ClientApplication
 {

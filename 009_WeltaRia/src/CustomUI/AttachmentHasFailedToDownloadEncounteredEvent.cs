@@ -1,5 +1,6 @@
 using ZALDETIA.CustomUIFramework.Events;
 using System;
+using ApplicationObject = ZALDETIA.ApplicationObject;
 
 namespace WeltaRia.CustomUI
 {

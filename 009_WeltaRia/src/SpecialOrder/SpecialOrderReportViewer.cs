@@ -1,7 +1,6 @@
 using ZALDETIA.ActiveReports;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonUI;
 using ZALDETIA.LocalDataAccess;
 using ZALDETIA.RemoteDataAccess;
 using System;

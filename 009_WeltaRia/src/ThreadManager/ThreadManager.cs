@@ -3,23 +3,20 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.TerminalServer;
 using WeltaRia.DaltaRix;
-using WeltaRia.DaltaRix.Messages;
+using static WeltaRia.DaltaRix.Messages;
 using WeltaRia.TalbeNor;
-using WeltaRia.Locks.DatabaseLock;
 using WeltaRia.Log;
 using WeltaRia.ProgrammingPoints;
-using WeltaRia.UserSecurity;
 using WeltaRia.FENMEROMaintenanceWatcher;
 
 using ZALDETIA.IDataAccess;
-using ZALDETIA.ISpecialOrders;
 using ZALDETIA.LocalDataAccess;
 using ZALDETIA.RemoteDataAccessSQL;
 using System;
 using System.Collections.Generic;
 using System.Threading;
 using ZALDETIA.CallOldParadigm;
-using WeltaRia.ExportManager;
+using CommonLibrary = ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.ThreadManager
 {

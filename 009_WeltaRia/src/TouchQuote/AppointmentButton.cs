@@ -9,11 +9,11 @@ using System.Runtime.CompilerServices;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.UnitOfWork;
-using CenterpointResources = WeltaRia.CenterpointResources.Strings;
 
 namespace WeltaRia.TouchQuote
 {
+    using Point = System.Windows.Point;
+    using CenterpointResources = WeltaRia.CenterpointResources.Strings;
     internal class AppointmentButton : Button
     {
         /// <summary>

@@ -423,7 +423,7 @@ namespace WeltaRia.TouchQuote
                     {
                         Guid freeThreadQuoteID = Guid.Empty;
                         int UploadCount = 0;
-                        QueueBackgroundProcess queueBackgroundProcess = AppObject.LocalDataAccess.GetQuoteBackgroundProcess(ID, ref freeThreadQuoteID, ref UploadCount);
+                        QueueBackgroundProcess queueBackgroundProcess = AppObject.LocalDataAccess.GetQuoteBackgroundProcess(ID, out freeThreadQuoteID, out UploadCount);
 
                         // An order takes priority; a save is done only when no order is queued and
                         // the upload count is positive.
@@ -450,7 +450,7 @@ namespace WeltaRia.TouchQuote
                                     string sErrorMsg = "";
                                     string sDirectoryName = "";
                                     int? nOrderNumber = null;
-                                    success = OrderHandler.DoOrder(quote, true, ref sErrorMsg, ref sDirectoryName, ref nOrderNumber);
+                                    success = OrderHandler.DoOrder(quote, true, out sErrorMsg, out sDirectoryName, out nOrderNumber);
                                     if (success)
                                     {
                                         if (!string.IsNullOrEmpty(quote.PONumber))
@@ -485,7 +485,7 @@ namespace WeltaRia.TouchQuote
 
                                         //Save template
                                         bool UseAllWindowCoverings = false;
-                                        AppObject.RemoteDataAccess.SaveTemplate(template, ref UseAllWindowCoverings);
+                                        AppObject.RemoteDataAccess.SaveTemplate(template, out UseAllWindowCoverings);
                                     }
 
                                     AppObject.LocalDataAccess.AddSmartQuote(quote, quote.PIT.gUserID);

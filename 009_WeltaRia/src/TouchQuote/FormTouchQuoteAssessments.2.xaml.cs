@@ -1,21 +1,12 @@
 using ZALDETIA.CallOldParadigm;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonUI;
-using ZALDETIA.ExportManager;
-using ZALDETIA.ExportManager.Dialogs;
 using ZALDETIA.GeneralUI;
-using ZALDETIA.OldParadigmDataAccess.DataAccess;
-using WeltaRia.AAMA2605;
 using WeltaRia.ClientApplication;
 using WeltaRia.ExtraPricing;
-using WeltaRia.PrefsGlobalChanges.Abstractions;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.WebCommon;
 using ZALDETIA.WCF;
-using ZALDETIA.WCF.BronzeGuard;
-using ZALDETIA.WCF.TouchQuote;
-using ZALDETIA.WpfTextControl;
 using Microsoft.Win32;
 using System;
 using System.Collections;
@@ -34,10 +25,11 @@ using System.Windows.Markup;
 using System.Windows.Media;
 using System.Windows.Media.Animation;
 using System.Windows.Threading;
-using WeltaRia.AAMA2605.UI;
-using WeltaRia.LineItemTextControl;
 
 using Forms = System.Windows.Forms;
+using Task = System.Threading.Tasks.Task;
+using HelperClasses = ZALDETIA.HelperClasses;
+using QuoteManagement = ZALDETIA.QuoteManagement;
 
 namespace WeltaRia.TouchQuote
 {

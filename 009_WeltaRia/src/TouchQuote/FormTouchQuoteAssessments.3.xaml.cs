@@ -3,10 +3,10 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.HelperClasses;
-using WeltaRia.CenterpointResources;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.SpecialOrder;
 using WeltaRia.ThreadManager;
+using WeltaRia.CenterpointResources;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -16,6 +16,10 @@ using System.Windows.Controls;
 using System.Windows.Media;
 using System.Windows.Markup;
 using System.Windows.Threading;
+using ApplicationObject = ZALDETIA.ApplicationObject;
+using CommonLibrary = ZALDETIA.CommonLibrary;
+using Quotation = ZALDETIA.CommonLibrary.Quotation;
+using Task = System.Threading.Tasks.Task;
 
 namespace WeltaRia.TouchQuote {
     public partial class FormTouchQuoteAssessments : CommonLibrary.WPFWindowWrapper, IAssessmentConfiguratorController, ITouchQuoteForWindowHost, IComponentConnector {

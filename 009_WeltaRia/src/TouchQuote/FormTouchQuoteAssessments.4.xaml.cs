@@ -22,14 +22,12 @@ using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.HelperClasses;
-using WeltaRia.CenterpointResources;
-using WeltaRia.TouchQuote.TouchQuoteSignature;
 using System.Linq.Expressions;
 using System.Reflection.Emit;
 using ZALDETIA.WCF;
-using ZALDETIA.CommonUI.BaseAdvancedSearch;
 using System.Windows.Threading;
 using WeltaRia.WebCommon;
+using WeltaRia.CenterpointResources;
 using System.Windows.Forms;
 using MessageBox = System.Windows.Forms.MessageBox;
 using KeyEventArgs = System.Windows.Input.KeyEventArgs;
@@ -40,13 +38,18 @@ using KeyboardNavigation = System.Windows.Input.KeyboardNavigation;
 
 using MouseButtonEventArgs = System.Windows.Input.MouseButtonEventArgs;
 using MouseButtonEventHandler = System.Windows.Input.MouseButtonEventHandler;
-using ZALDETIA.WCF.Faults;
 using Color = System.Windows.Media.Color;
 using Path = System.IO.Path;
 using UserControl = System.Windows.Controls.UserControl;
+using ApplicationObject = ZALDETIA.ApplicationObject;
+using Task = System.Threading.Tasks.Task;
+using Errorhandler = ZALDETIA.Errorhandler;
+using Encryption = ZALDETIA.CommonLibrary.Security.Encryption;
+using ConfiguratorTypes = ZALDETIA.CommonLibrary.ConfiguratorTypes;
 
 namespace WeltaRia.TouchQuote
 {
+    using Window = System.Windows.Window;
     public partial class FormTouchQuoteAssessments : WPFWindowWrapper, IAssessmentConfiguratorController, ITouchQuoteForWindowHost
     {
         #region IAssessmentConfiguratorController Members
@@ -158,7 +161,7 @@ namespace WeltaRia.TouchQuote
             {
                 // Nothing is downloaded unless the user says Yes. The "nothing to sync" message
                 // only appears on a manual request.
-                if (await ShowMessageBoxAsync(Strings.TQ4WinUpdatePresentationsFromServerPrompt, MessageBoxButtons.YesNo) == DialogResult.Yes)
+                if (await ShowMessageBoxAsync(Strings.TQ4WinUpdatePresentationsFromServerPrompt, MessageBoxButtons.YesNo) == System.Windows.Forms.DialogResult.Yes)
                 {
                     int FailedCount = await DoSynchronizingPresentations(oPresentationsToLoad, sPresentationFolder);
                     if (FailedCount > 0)
@@ -651,7 +654,7 @@ namespace WeltaRia.TouchQuote
             {
                 // A configurator exception is shown to the user and not rethrown. Lines are then
                 // applied only if at least one was configured and masters came back.
-                bConfiguredAtLeastOne = oCallConfigurator.BuildLineItemMastersFromAssessment(linesToBuild, ref returnedMasters, false, false);
+                bConfiguredAtLeastOne = oCallConfigurator.BuildLineItemMastersFromAssessment(linesToBuild, out returnedMasters, false, false);
             }
             catch (Exception ex)
             {
@@ -785,7 +788,7 @@ namespace WeltaRia.TouchQuote
                 DialogResult result = await ShowMessageBoxAsync(message.MessageText, btn);
                 // An OK-only error always marks the quote invalid. For Yes/No, only a Cancel
                 // result does.
-                if (message.MessageType == ErrorTypes.ErrorOK || result == DialogResult.Cancel)
+                if (message.MessageType == ErrorTypes.ErrorOK || result == System.Windows.Forms.DialogResult.Cancel)
                 {
                     message.Result.IsValid = false;
                 }
@@ -807,7 +810,7 @@ namespace WeltaRia.TouchQuote
             // Any countdown value, including zero, gives an auto-close result of OK.
             if (AutoCloseCountdown != null)
             {
-                AutoCloseResult = DialogResult.OK;
+                AutoCloseResult = System.Windows.Forms.DialogResult.OK;
             }
             ucTouchQuoteMessageBox oMessageBox = new ucTouchQuoteMessageBox(Message, Buttons, FormStyles, AutoCloseCountdown, AutoCloseResult);
             await RunModalDialogControlAsync(oMessageBox);

@@ -6,63 +6,33 @@ using System.Windows.Input;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.GeneralUI;
-using CenterpointResources = WeltaRia.CenterpointResources;
-using ZALDETIA.CommonLibrary.Logging;
 using System.Windows.Media;
 using System.IO;
-using ProductConfigurator.Interfaces;
-using ZALDETIA.AnywhereQuoteVariables;
 using ZALDETIA.Reporting;
-using ZALDETIA.CommonLibrary.EventArguments;
 using System.Windows.Controls;
-using WeltaRia.UnitsOfMeasure;
 using System.Windows.Threading;
-using WeltaRia.ApplicationProgrammingPoints;
-using ZALDETIA.GeneralUI.WPF;
-using ZALDETIA.GeneralUILibrary.UnitsOfMeasure;
-using WeltaRia.Globalizing;
 using System.Windows.Interop;
 using System.Diagnostics;
 using ZALDETIA.HelperClasses;
 using System.Windows.Shapes;
-using WeltaRia.QuoteExport;
-using WeltaRia.CenterpointResources;
 using System.Windows.Media.Animation;
 using ZALDETIA.GlobalChanges;
-using WeltaRia.GlobalsManager;
-using ZALDETIA.SpecialOrderInterface.WPF;
 using System.Threading.Tasks;
-using ZALDETIA.ProductConfigurator.Controls.Parameters;
-using WeltaRia.UserConfigurationChanges;
-using ProductConfigurator.FileLoaders;
-using static ZALDETIA.GeneralUI.FormEditBasedOnItems;
 using System.Xml.Serialization;
 using WeltaRia.Common;
-using WeltaRia.Converters;
-using WeltaRia.Quotes;
-using WeltaRia.Numerics;
-using ZALDETIA.CenterpointUI.HelperClasses;
+using WeltaRia.CenterpointResources;
 using System.Windows.Forms;
-using ListWithEvents;
 using WinFormsKeyEventArgs = System.Windows.Forms.KeyEventArgs;
 using MessageBoxIcon = System.Windows.Forms.MessageBoxIcon;
 using MessageBoxButtons = System.Windows.Forms.MessageBoxButtons;
 using DialogResult = System.Windows.Forms.DialogResult;
-using ZALDETIA.ProductConfigurator.Controls.Classification;
-using WeltaRia.Configuration;
-using CommonCommandLine;
-using ZALDETIA.CenterpointPlugins.TouchQuote.Interfaces;
-using WeltaRia.ViewModels.TouchQuote;
-using WeltaRia.Web.QuoteApi.DTO.Assessments;
-using WeltaRia.Services.Assessments;
-using WeltaRia.DataStructures;
-using QuoteExport;
-using WeltaRia.Components.Assessments;
-using WeltaRia.Web;
-using EncryptingDecrypting = WeltaRia.EncryptingDecrypting;
+using Task = System.Threading.Tasks.Task;
+using CenterpointResources = WeltaRia.CenterpointResources;
+using CenterpointUI = ZALDETIA.CenterpointUI;
 
 namespace WeltaRia.TouchQuote
 {
+    using Window = System.Windows.Window;
     public partial class FormTouchQuoteAssessments : WPFWindowWrapper, IAssessmentConfiguratorController, ITouchQuoteForWindowHost
     {
         #region Variables

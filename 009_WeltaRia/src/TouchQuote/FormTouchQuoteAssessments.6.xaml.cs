@@ -1,11 +1,8 @@
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Resources;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.HelperClasses;
-using static ZALDETIA.HelperClasses.SubmitOrderHelper;
 using WeltaRia.ProgrammingPoints;
-using ZALDETIA.Presentations.Events;
 using ZALDETIA.QuoteManagement;
 using ZALDETIA.WorkflowProject;
 using System;
@@ -18,6 +15,8 @@ using System.Windows.Controls;
 using C = ZALDETIA.CommonLibrary;
 using DialogResult = System.Windows.Forms.DialogResult;
 using MessageBoxButtons = System.Windows.Forms.MessageBoxButtons;
+using Task = System.Threading.Tasks.Task;
+using static ZALDETIA.HelperClasses.SubmitOrderHelper;
 
 namespace WeltaRia.TouchQuote
 {
@@ -69,7 +68,7 @@ namespace WeltaRia.TouchQuote
 
                 // Cancel or closing the box stops the submit here; the quote has not been saved or
                 // changed yet.
-                if(warningDialogResult != DialogResult.OK)
+                if(warningDialogResult != System.Windows.Forms.DialogResult.OK)
                 {
                     return;
                 }
@@ -121,7 +120,7 @@ namespace WeltaRia.TouchQuote
             DialogResult dialogResult = await ShowMessageBoxAsync(CenterpointResources.Strings.TQ4WinOSSubmitThisQuoteAsAnOrder,
                                                                  MessageBoxButtons.OKCancel);
 
-            if (dialogResult != DialogResult.OK)
+            if (dialogResult != System.Windows.Forms.DialogResult.OK)
                 return;
 
             // Either branch saves the quote; the workflow branch saves once before uploading, and

@@ -1,19 +1,16 @@
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CallOldParadigm;
-using ZALDETIA.CenterpointUI.LayoutUtilities;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.PerformanceData;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CustomUIFramework;
-using ZALDETIA.ErrorObject;
 using ZALDETIA.Errorhandler;
-using WeltaRia.CenterpointResources;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.GlobalChanges;
 using ZALDETIA.HelperClasses;
-using ZALDETIA.LogUtility;
 using WeltaRia;
 using WeltaRia.ProgrammingPoints;
+using WeltaRia.CenterpointResources;
 using ZALDETIA.UpdatePK;
 using System;
 using System.Collections;
@@ -28,6 +25,7 @@ using System.Windows.Forms;
 using Label = System.Windows.Controls.Label;
 using UserControl = System.Windows.Controls.UserControl;
 using RowDefinition = System.Windows.Controls.RowDefinition;
+using CommonLibrary = ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.TouchQuote
 {
@@ -641,8 +639,8 @@ namespace WeltaRia.TouchQuote
                     else
                         {
                         DialogResult copyMostRecentlyEditedLineRes = await ShowMessageBoxAsync(WeltaRia.CenterpointResources.Strings.TQ4WinOSCopyTheLastLine, MessageBoxButtons.YesNoCancel);
-                        if (copyMostRecentlyEditedLineRes != DialogResult.Cancel)
-                        { RunAssessmentConfiguratorForNewLine(copyMostRecentlyEditedLineRes == DialogResult.Yes, false, false, (int)ctlGrid.CurrentBrandId); }
+                        if (copyMostRecentlyEditedLineRes != System.Windows.Forms.DialogResult.Cancel)
+                        { RunAssessmentConfiguratorForNewLine(copyMostRecentlyEditedLineRes == System.Windows.Forms.DialogResult.Yes, false, false, (int)ctlGrid.CurrentBrandId); }
                     }
                 }
             }

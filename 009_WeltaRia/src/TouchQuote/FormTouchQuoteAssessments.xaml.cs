@@ -17,9 +17,9 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.GeneralUI;
-using WeltaRia.CenterpointResources;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.ThreadManager;
+using WeltaRia.CenterpointResources;
 using ConfiguratorStruct = ZALDETIA.CommonLibrary.ConfiguratorStruct;
 using Form = System.Windows.Forms.Form;
 using MessageBoxButtons = System.Windows.Forms.MessageBoxButtons;
@@ -27,6 +27,7 @@ using UserControl = System.Windows.Controls.UserControl;
 
 namespace WeltaRia.TouchQuote
 {
+    using Window = System.Windows.Window;
     /// <summary>
     /// Interaction logic for FormTouchQuoteAssessments.xaml
     /// </summary>
@@ -569,10 +570,10 @@ namespace WeltaRia.TouchQuote
             byte[] brandWatermark = null;
             AppObject.LocalDataAccess.LoadTouchQuoteUIConfiguration(
                 AppObject.User.UserID,
-                ref m_sTitleBarColor,
-                ref sUnusedText,
-                ref aUnusedData,
-                ref brandWatermark);
+                out m_sTitleBarColor,
+                out sUnusedText,
+                out aUnusedData,
+                out brandWatermark);
 
             // A null colour from the stored UI configuration means no customization exists, so the
             // default title bar colour is used for building the style dictionary.

@@ -1,9 +1,11 @@
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Shapes;
+using CommonLibrary = ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.TouchQuote
 {
+    using Rectangle = System.Windows.Shapes.Rectangle;
 	/// <summary>
 	/// Drawn tri-state checkbox: a rectangle for the unset state and an ellipse for checked;
 	/// unchecked shows neither.

@@ -8,10 +8,10 @@ using ZALDETIA.GeneralUI;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.ApplicationObject;
 using WeltaRia.ProgrammingPoints;
+using WeltaRia.CenterpointResources;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.HelperClasses;
 using System.Windows.Data;
-using WeltaRia.CenterpointResources;
 
 namespace WeltaRia.TouchQuote
 {

@@ -3,7 +3,6 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
 using System.Windows.Media.Animation;
-using ZALDETIA.Services.Common;
 using WeltaRia.CenterpointQuoteControls;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.CommonLibrary.Quotation;

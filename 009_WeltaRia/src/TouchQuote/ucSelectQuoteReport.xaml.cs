@@ -14,6 +14,7 @@ using ZALDETIA.CommonLibrary.Quotation;
 using System.Windows.Interop;
 
 namespace WeltaRia.TouchQuote {
+    using Window = System.Windows.Window;
    /// <summary>
    /// Interaction logic for ucSelectQuoteReport.xaml
    /// </summary>

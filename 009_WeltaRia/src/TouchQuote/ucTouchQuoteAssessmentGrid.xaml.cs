@@ -22,9 +22,19 @@ using System.Windows.Media.Imaging;
 using System.Windows.Shapes;
 using System.Xml;
 using LineItemControl = DorroTo.LineItemControl;
+using ApplicationObject = ZALDETIA.ApplicationObject;
+using CommonLibrary = ZALDETIA.CommonLibrary;
+using Task = System.Threading.Tasks.Task;
+using HelperClasses = ZALDETIA.HelperClasses;
+using CallOldParadigm = ZALDETIA.CallOldParadigm;
+using UpdatePK = ZALDETIA.UpdatePK;
+using GeneralUIResources = ZALDETIA.GeneralUI.GeneralUIResources;
 
 namespace WeltaRia.TouchQuote
 {
+    using Window = System.Windows.Window;
+    using Rectangle = System.Windows.Shapes.Rectangle;
+    using Point = System.Windows.Point;
 	/// <summary>
 	/// Interaction logic for ucTouchQuoteAssessmentGrid.xaml
 	/// </summary>
@@ -2379,7 +2389,7 @@ namespace WeltaRia.TouchQuote
 
 			string stringID = null;
 			string sPrompt = HelperClasses.LineItemMasterHelper.GetCancelConfirmationPrompt(
-				  oRows.Count == 1 ? oRows[0].LIM : null, HostForm.AppObject, bCancel, ref stringID);
+				  oRows.Count == 1 ? oRows[0].LIM : null, HostForm.AppObject, bCancel, out stringID);
 
 			System.Windows.Forms.DialogResult Res = await HostForm.ShowMessageBoxAsync(sPrompt, System.Windows.Forms.MessageBoxButtons.OKCancel);
 			bool bOkay = Res == System.Windows.Forms.DialogResult.OK;

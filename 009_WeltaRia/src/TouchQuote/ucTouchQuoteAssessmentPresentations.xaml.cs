@@ -1,7 +1,5 @@
 using ZALDETIA.CommonLibrary;
-using WeltaRia.CenterpointResources;
 using ZALDETIA.WCF;
-using Strings = WeltaRia.CenterpointResources.Strings;
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;
@@ -16,6 +14,11 @@ using Media = System.Windows.Media;
 using Wpf = ZALDETIA.CommonLibrary.UI;
 using System.Windows.Media.Imaging;
 using ZALDETIA.GeneralUI;
+using WeltaRia.CenterpointResources;
+using ApplicationObject = ZALDETIA.ApplicationObject;
+using GeneralUI = ZALDETIA.GeneralUI;
+using Strings = WeltaRia.CenterpointResources.Strings;
+using Task = System.Threading.Tasks.Task;
 
 namespace WeltaRia.TouchQuote
 {

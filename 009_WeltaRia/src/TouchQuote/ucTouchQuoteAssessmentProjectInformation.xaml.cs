@@ -10,9 +10,12 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary.Quotation;
 using System.Windows.Input;
 using System.Threading.Tasks;
+using Task = System.Threading.Tasks.Task;
 
 namespace WeltaRia.TouchQuote
 {
+    using Window = System.Windows.Window;
+    using Point = System.Windows.Point;
     /// <summary>
     /// Interaction logic for ucTouchQuoteAssessmentProjectInformation.xaml
     /// </summary>

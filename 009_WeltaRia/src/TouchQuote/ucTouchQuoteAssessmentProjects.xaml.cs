@@ -7,11 +7,11 @@ using System.Windows.Threading;
 using System.Diagnostics;
 
 
-using WeltaRia.CenterpointResources;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.GeneralUI;
+using WeltaRia.CenterpointResources;
 
 namespace WeltaRia.TouchQuote
 {

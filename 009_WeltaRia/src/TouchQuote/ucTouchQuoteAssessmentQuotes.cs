@@ -1,5 +1,4 @@
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.ApplicationObject.ControlFactory;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.GeneralUI;
@@ -12,9 +11,12 @@ using System.Windows.Controls;
 using System.Windows.Data;
 using System.Windows.Media.Animation;
 using System.Windows.Shapes;
+using GeneralUI = ZALDETIA.GeneralUI;
 
 namespace WeltaRia.TouchQuote
 {
+    using Window = System.Windows.Window;
+    using Point = System.Windows.Point;
 	internal partial class ucTouchQuoteAssessmentQuotes : UserControl, ITouchQuoteForWindowsViewControl
 	{
 		// The styles

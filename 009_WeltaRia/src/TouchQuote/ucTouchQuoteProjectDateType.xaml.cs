@@ -3,9 +3,9 @@ using System.Collections.Generic;
 using System.Diagnostics;
 using System.Windows;
 using System.Windows.Controls;
-using WeltaRia.CenterpointResources;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
+using WeltaRia.CenterpointResources;
 
 namespace WeltaRia.TouchQuote
 {

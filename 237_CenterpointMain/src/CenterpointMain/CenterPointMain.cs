@@ -138,7 +138,7 @@ namespace CenterpointMain
                return;
             }
 
-            if (new FileInfo(Assembly.GetExecutingAssembly().Location.Substring(0, Assembly.GetExecutingAssembly().Location.LastIndexOf('\\')) + "\\check.ontheserver").Exists)
+            if (new FileInfo(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location) + "\\check.ontheserver").Exists)
             {
                string message = "SeldaVex can only be run from a client directory.";
                if (!m_bIsSilentMode)
@@ -218,8 +218,7 @@ namespace CenterpointMain
                return;
             }
 
-            string appPath = Assembly.GetExecutingAssembly().Location;
-            appPath = appPath.Substring(0, appPath.LastIndexOf("\\"));
+            string appPath = Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location);
             Directory.SetCurrentDirectory(appPath);
 
             /*

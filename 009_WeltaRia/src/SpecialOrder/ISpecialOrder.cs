@@ -1,0 +1,15 @@
+// ISpecialOrder, ISpecialOrderForOrdering: missing from the first commit; written from their callers (Form1.33,
+// Form1_DoSpecialOrder, FormSpecialOrderList): the special order list form, built in or loaded from
+// AppConfig.SpecialOrderAssembly/SpecialOrderListClass; Form1 shows it as a Form.
+namespace WeltaRia.SpecialOrder
+{
+    public interface ISpecialOrder
+    {
+    }
+
+    /// <summary>A special order list that can order a quote itself: it calls the handler when the quote is ready.</summary>
+    public interface ISpecialOrderForOrdering
+    {
+        void AddEventOnQuoteReadyForOrder(OnQuoteReadyForOrder oOrderDelegate);
+    }
+}
