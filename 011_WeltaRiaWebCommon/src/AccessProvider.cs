@@ -141,6 +141,10 @@ namespace WeltaRia.WebCommon
 		Warning = 54,
 		NoPOGenerated = 55,
 		ErrorServerDataNeedsRefreshServerSideOnly = 56,
+		// Named by 009 (Form1).
+		BadProgram = 57,
+		// Named by 009 (Form1.11, Form1.13).
+		Q_SAVE_OTHER_COMPUTER_STATUS = 58, CompanyBlockedForOrders = 59,
 	    // Members the business logic names (appended).
 	    SuccessNoErrors = Success
 	}

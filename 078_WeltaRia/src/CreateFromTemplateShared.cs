@@ -12,6 +12,7 @@ using System.Collections;
 using System.Diagnostics;
 using ZALDETIA.UpdatePK;
 using ZALDETIA.IDataAccess;
+using ZALDETIA.CenterpointUI;
 
 namespace WeltaRia
 {
@@ -1068,13 +1069,13 @@ namespace WeltaRia
                         Boolean vendorProcessRun = true;
 
                         var oInput = new DealerVendorRemoteDataAccessInputParameter();
-                        oInput.QuoteInputData = new QuoteInputData(RunFunctionAction.MakeTemplateChanges);
+                        oInput.QuoteInputData = new QuoteInputData(RunFunctionAction.TemplateChanges);
 
                         oInput.QuoteInputData.QuoteID = template_guid;
                         oInput.QuoteInputData.TemplatesToCopy = lIDs;
                         oInput.QuoteInputData.TemplateQuantityChanges = lLIs;
 
-                        success = procList.RunDealerVendorRemoteDataAccessFunction(oAppObject.AppConfig, oVendorProcess, RunFunctionAction.MakeTemplateChanges, oInput, ref oVendorOutPut, ref vendorProcessRun);
+                        success = procList.RunDealerVendorRemoteDataAccessFunction(oAppObject.AppConfig, oVendorProcess, RunFunctionAction.TemplateChanges, oInput, out oVendorOutPut, out vendorProcessRun);
 
                         if (vendorProcessRun)
                         {

@@ -12,6 +12,7 @@ using ZALDETIA.CommonLibrary.NameValue;
 
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.IASIQuoteHeader;
+using IASIQuoteHeader = ZALDETIA.IASIQuoteHeader;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary.Quotation;
 using System.Reflection;

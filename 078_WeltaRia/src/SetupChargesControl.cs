@@ -531,18 +531,9 @@ namespace WeltaRia
                                                 m_oAppObject.User.ValidateSecurity("TwoStepUser"),
                                                 m_oAppObject.User.ValidateSecurity("TwoStep"),
                                                 m_oQuote.MarkupType, m_oQuote.QuoteType,
-                                                m_oAppObject.AppConfig.UseCustomerListPrice,
-                                                UpdateLineCustomerList: true,
-                                                UseDealerMarkupForCustomerMargin: false,
-                                                a_oCurrentCustomerPriceItems: null,
-                                                a_DealerPricingReductions: null,
-                                                a_CustomerPricingReductions: null,
-                                                a_bRecalculateDiscounts: false,
-                                                a_eAppSection: UserContexts.QuoteTool,
-                                                a_iManagedAccessoryID: -1,
-                                                copyDealerPriceToCustomerPriceForManualLines: m_oAppObject.AppConfig.CopyDealerPriceToCustomerPriceForManualLines,
-                                                twoStepCompanyPriceType: m_oQuote.TwoStepCompanyMarkupPriceType,
-                                                twoStepCompanyDiscounts: m_oQuote.TwoStepCompanyDiscounts);
+                                                m_oAppObject.AppConfig.UseCustomerListPrice, true, false, false, null, null, false,
+                                                UserContexts.QuoteTool, -1, m_oAppObject.AppConfig.CopyDealerPriceToCustomerPriceForManualLines,
+                                                m_oQuote.TwoStepCompanyMarkupPriceType, m_oQuote.TwoStepCompanyDiscounts, null);
                         QuoteSetDirty(false);
                         RefreshLines(false);
                         LoadSetupCharges();

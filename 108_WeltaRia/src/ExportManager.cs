@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Xml;
 using System.Windows.Forms;
 using System.Reflection;
+using ApplicationObject = ZALDETIA.ApplicationObject;
 
 namespace WeltaRia
 {
@@ -49,7 +50,7 @@ namespace WeltaRia
             string PathTo = Assembly.GetCallingAssembly().Location;
             // This keeps the folder and drops the file name, so "C:\App\X.dll" gives "C:\App". A
             // non-empty DebugAppPath replaces the folder.
-            PathTo = PathTo.Substring(0, PathTo.LastIndexOf("\\"));
+            PathTo = System.IO.Path.GetDirectoryName(PathTo);
             if (appObject != null && !string.IsNullOrEmpty(appObject.AppConfig.DebugAppPath))
             {
                 PathTo = appObject.AppConfig.DebugAppPath;

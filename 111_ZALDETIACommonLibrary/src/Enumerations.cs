@@ -325,7 +325,9 @@ namespace ZALDETIA.CommonLibrary
         CustomTask = CustomProcessTask, EngineeringProcess = StartEngineering,
         Authorized_Exception = 27, Discount_Eligibility_RFH_Retail_Size = 28, Exceptional_Discount = 29, External_Task = 30,
         Generic_Discount = 31, Internal_External_Task = 32, Loyalty_Discount = 33, Milestone = 34, Placeholder = 35,
-        Regular_Discount = 36, Regular_Task = 37
+        Regular_Discount = 36, Regular_Task = 37,
+        // Named by 006 (special order screens: the re-engineering task of a line).
+        RESPECIAL_ORDER = 38
     }
 
     /// <summary>
@@ -617,7 +619,9 @@ namespace ZALDETIA.CommonLibrary
         Components = 10,
         Problems = 11,
         Services = 12,
-        Touch = 13
+        Touch = 13,
+        // Named by 194 (its search control fills its components and problems lists with them).
+        Parts = Components, Events = Problems
     }
 
     /// <summary>

@@ -294,7 +294,9 @@ namespace ZALDETIA.CommonLibrary
 		// Named by 009 (WeltaRia.ClientApplication).
 		ServiceOrder = 15,
 		// Named by 009 (Form1).
-		WorkFlow = Workflow, ResourceScheduling = 16, Workflow
+		WorkFlow = Workflow, ResourceScheduling = 16, Workflow,
+		// Named by 194 (ResourceScheduling): licence keys, so new values.
+		ImagingXP = 18, ParadigmCalendars = 19
 	}
 
 	public enum LimitedActionsStatusLevel
@@ -389,7 +391,6 @@ namespace ZALDETIA.CommonLibrary
 		MfrExtPrice,
 		CtrPrice,
 		CtrExtPrice,
-		SplitterWidth = Splitter,
 		CommentRoom = CtrExtPrice + 1,
 		ExtraIcons,
 		Icon,
@@ -409,7 +410,10 @@ namespace ZALDETIA.CommonLibrary
 		ListPrice,
 		ExtendedPrice,
 		Line,
-		PKNumber
+		PKNumber,
+		// Named by 232: the splitter column kind (its own value: the header's column list holds each value once), and no column.
+		SplitterWidth,
+		None
 	}
 
 	public enum LineItemDisplayGridTypes
@@ -1591,7 +1595,9 @@ namespace ZALDETIA.CommonLibrary
 		TotalPayments,
 		SubSubTotalCustomerPrice,
 		SubSubTotalDealerPrice,
-		SubTotalManufacturerPrice
+		SubTotalManufacturerPrice,
+		// Named by 232 (the line item row's extended prices).
+		ManufacturerCostExtendedPrice, DealerCostExtendedPrice, CustomerPurchaseExtendedPrice
 	}
 
 	public enum PricingVersions
@@ -1929,7 +1935,9 @@ namespace ZALDETIA.CommonLibrary
 		// Named by 219 (the workflow screens).
 		Accepted = 20, InProgress = 21, NotStartedActive = 22,
 		// Named by 006 (special order screens).
-		Ready = 23, Waiting = 24
+		Ready = 23, Waiting = 24,
+		// Named by 006 (special order screens: the open engineering tasks).
+		Pending = 25, ReadyToStart = 26
 	}
 
 	public enum QuoteWFInfoSortOptions

@@ -238,6 +238,47 @@ namespace ZALDETIA.CommonLibrary
             }
         }
 
+        /// <summary>A window's rectangle in screen coordinates (Windows' RECT).</summary>
+        [StructLayout(LayoutKind.Sequential)]
+        public struct RECT
+        {
+            public int Left;
+            public int Top;
+            public int Right;
+            public int Bottom;
+        }
+
+        [DllImport("user32.dll", EntryPoint = "FindWindow", CharSet = CharSet.Unicode)]
+        private static extern IntPtr FindWindowNative(string lpClassName, string lpWindowName);
+
+        [DllImport("user32.dll", EntryPoint = "IsWindowVisible")]
+        private static extern bool IsWindowVisibleNative(IntPtr hWnd);
+
+        [DllImport("user32.dll", EntryPoint = "GetWindowRect")]
+        private static extern bool GetWindowRectNative(IntPtr hWnd, out RECT lpRect);
+
+        /// <summary>
+        /// Where the touch keyboard (the window DisplayTouchKeyboard's program opens) is on the screen while it shows;
+        /// null when it is closed or hidden, or where Windows' calls are missing.
+        /// </summary>
+        public static RECT? FindTouchKeyboardLocation()
+        {
+            try
+            {
+                IntPtr hKeyboard = FindWindowNative("IPTip_Main_Window", null);
+                if (hKeyboard == IntPtr.Zero || !IsWindowVisibleNative(hKeyboard))
+                    return null;
+                RECT location;
+                if (!GetWindowRectNative(hKeyboard, out location))
+                    return null;
+                return location;
+            }
+            catch (Exception ex) when (ex is DllNotFoundException || ex is EntryPointNotFoundException)
+            {
+                return null;
+            }
+        }
+
         /// <summary>Closes the touch keyboard that DisplayTouchKeyboard started.</summary>
         public static void HideTouchKeyboard()
         {

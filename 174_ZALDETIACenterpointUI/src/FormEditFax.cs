@@ -10,6 +10,7 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.PerformanceData;
 using ZALDETIA.CommonLibrary.Quotation;
+using ZALDETIA.CommonLibrary.UI;
 using ZALDETIA.Reporting;
 using Microsoft.Win32;
 using WeltaRia.ProgrammingPoints;
@@ -1132,7 +1133,7 @@ namespace ZALDETIA.CenterpointUI
             if (oAppObject.User.Manufacturer)
                 TheType = oAppObject.RemoteDataAccessSQL.GetFaxDataType();
             else
-                oAppObject.RemoteDataAccess.GetFaxDataType(ref TheType);
+                oAppObject.RemoteDataAccess.GetFaxDataType(out TheType);
 
             return TheType;
         }

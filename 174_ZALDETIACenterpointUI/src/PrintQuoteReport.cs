@@ -21,6 +21,7 @@ using ZALDETIA.IInvoiceCreator;
 using ZALDETIA.IReportInterface;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.Reporting;
+using ReportViewer;
 
 namespace ZALDETIA.CenterpointUI
 {
@@ -201,19 +202,19 @@ namespace ZALDETIA.CenterpointUI
                     if (m_oAppConfig.RunReportsOutOfProcess == true)
                     {
                         ReportPrinted = ZALDETIA.Reporting.ReportOutOfProcessLogic.PrintReportOutOfProcess(
-                            appObject: m_oAppObject,
-                            quote: Quote,
-                            programmingPoints: ProgrammingPoints,
-                            reportingFilePath: sPrintQuoteFilePath,
-                            reportName: ReportName,
-                            layoutDefinition: ReportDefinition,
-                            recordSetPattern: RecordSetPattern,
-                            allActiveReports: alActiveReports,
-                            layoutType: (ZALDETIA.CommonLibrary.ActiveReportLayoutType)LayoutType,
-                            scriptReferences: ScriptReferences,
-                            showPrintDialog: ShowPrintDialog,
-                            reportingTimeout: m_oAppObject.AppConfig.ActiveReportsTimeout,
-                            pageCount: out PageCount);
+                            AppObject: m_oAppObject,
+                            Quote: Quote,
+                            ProgrammingPoints: ProgrammingPoints,
+                            Path: sPrintQuoteFilePath,
+                            ReportName: ReportName,
+                            XMLDefinition: ReportDefinition,
+                            RecordSetPattern: RecordSetPattern,
+                            AllActiveReports: alActiveReports,
+                            LayoutType: (ZALDETIA.CommonLibrary.ActiveReportLayoutType)LayoutType,
+                            ScriptReferences: ScriptReferences,
+                            ShowPrintDialog: ShowPrintDialog,
+                            ActiveReportsTimeout: m_oAppObject.AppConfig.ActiveReportsTimeout,
+                            PageCount: out PageCount);
                     }
                     else
                     {
@@ -227,7 +228,7 @@ namespace ZALDETIA.CenterpointUI
                     // stand in for the quote identity in that case.
                     Invoice.ID = Quote == null ? Guid.Empty : Quote.QuotationID;
                     Invoice.QuoteNumber = Quote == null ? string.Empty : Quote.UserQuoteNumber;
-                    Invoice.XMLData = sPrintQuoteFilePath;
+                    Invoice.DataPath = sPrintQuoteFilePath;
                     Invoice.ReportName = ReportName;
                     Invoice.XMLDefinition = ReportDefinition;
                     Invoice.RecordSetPattern = RecordSetPattern;
@@ -246,28 +247,28 @@ namespace ZALDETIA.CenterpointUI
                     Invoice.ScriptReferences = ScriptReferences;
                     Invoice.Initialize(m_oAppObject, Quote, ProgrammingPoints);
 
-                    // Tablet mode fills the desktop around the parent window. Otherwise, saved
-                    // main-window coordinates are used only when some have been stored.
+                    // Tablet mode fills the desktop around the parent window. Otherwise, the viewer's
+                    // saved coordinates are used only when some have been stored.
                     if (InTabletMode)
                     {
                         UIHelper.GetFillDesktopFormCoordinates(ParentHandle, out int FormLeft, out int FormTop, out System.Drawing.Size FormSize);
                         Invoice.FormLocation = new Point(FormLeft, FormTop);
                         Invoice.FormSize = FormSize;
                     }
-                    else if (m_oAppObject.User.ApplicationPreferences.FormMainCoordinates != System.Drawing.Rectangle.Empty)
+                    else if (m_oAppObject.User.ApplicationPreferences.FormPrintReportCoordinates != System.Drawing.Rectangle.Empty)
                     {
                         // When the saved state is Maximized, the fixed 600x600 size at (10,10) is
                         // used instead, so restoring the window does not reopen it at full screen
                         // size.
-                        if (m_oAppObject.User.ApplicationPreferences.FormPrintReportWindowState == ApplicationPrefs.ApplicationPrefs.FormWindowState.Maximized)
+                        if (m_oAppObject.User.ApplicationPreferences.FormPrintReportWindowState == System.Windows.Forms.FormWindowState.Maximized)
                         {
                             Invoice.FormLocation = m_DefaultFormLocation;
                             Invoice.FormSize = m_DefaultFormSize;
                         }
                         else
                         {
-                            Invoice.FormLocation = m_oAppObject.User.ApplicationPreferences.FormMainCoordinates.Location;
-                            Invoice.FormSize = m_oAppObject.User.ApplicationPreferences.FormMainCoordinates.Size;
+                            Invoice.FormLocation = m_oAppObject.User.ApplicationPreferences.FormPrintReportCoordinates.Location;
+                            Invoice.FormSize = m_oAppObject.User.ApplicationPreferences.FormPrintReportCoordinates.Size;
                         }
                     }
 
@@ -665,8 +666,7 @@ namespace ZALDETIA.CenterpointUI
         {
             IReportViewerInterface Invoice = (IReportViewerInterface)sender;
 
-            // Stores the viewer bounds as FormPrintReportCoordinates. The display code reads
-            // FormMainCoordinates, not this value.
+            // Stores the viewer bounds as FormPrintReportCoordinates; the next display opens there.
             m_oAppObject.User.ApplicationPreferences.FormPrintReportCoordinates = new System.Drawing.Rectangle(Invoice.FormLocation.X, Invoice.FormLocation.Y, Invoice.FormSize.Width, Invoice.FormSize.Height);
         }
 

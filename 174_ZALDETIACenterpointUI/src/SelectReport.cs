@@ -1507,7 +1507,7 @@ namespace ZALDETIA.CenterpointUI
                        { return p1.RealName.CompareTo(p2.RealName); });
                     // Only headers related to the current user and not marked for removal are
                     // kept.
-                    List<QuotePrintHeader> lstItems = frm.QuotePrintHeaders.FindAll(qph => qph.RelatedUsers.Contains(m_oUser.UserID) && qph.Action != QuotePrintHeaderAction.Remove); // only keep what the user is related to
+                    List<QuotePrintHeader> lstItems = frm.QuotePrintHeaders.FindAll(qph => qph.RelatedUsers.Contains(m_oUser.UserID) && qph.Action != QuotePrintHeaderAction.Delete); // only keep what the user is related to
                     foreach (QuotePrintHeader header in lstItems)
                     {
                         this.cbQuoteHeaders.Items.Add(header);

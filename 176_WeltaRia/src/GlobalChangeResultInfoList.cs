@@ -218,6 +218,13 @@ namespace WeltaRia
         public string Unit { get; set; }
 
         /// <summary>
+        /// What produced the result: a global change (the default; every producer in this checkout), or the
+        /// assessment configurator's evaluation (a configuration without defaults, missing part numbers), whose
+        /// results the touch quote treats as critical.
+        /// </summary>
+        public GlobalChangeResultSource SourceType { get; set; }
+
+        /// <summary>
         /// Gets the serilaziont of this object
         /// </summary>
         /// <param name="Writer">object to write to</param>
@@ -260,5 +267,15 @@ namespace WeltaRia
             Writer.WriteEndElement();
         }
 
+    }
+
+    /// <summary>
+    /// Where a global changes result came from (GlobalChangesResultInfo.SourceType).
+    /// </summary>
+    public enum GlobalChangeResultSource
+    {
+        GlobalChange,
+        ConfigurationWithoutDefaults,
+        MissingPartNumbers
     }
 }

@@ -89,8 +89,8 @@ namespace ResourceScheduling
             m_oAppObject = appObject;
             m_oProgrammingPoints = programmingPoints;
             // A user without a Scheduling license entry gets license id 0.
-            if (m_oAppObject.User.LicenseIDs[ZALDETIA.CommonLibrary.LicensedModules.Scheduling.ToString()] != null)
-                m_iLicenseID = Int32.Parse(m_oAppObject.User.LicenseIDs[ZALDETIA.CommonLibrary.LicensedModules.Scheduling.ToString()].Value);
+            if (m_oAppObject.User.LicenseIDs[ZALDETIA.CommonLibrary.LicensedModules.ResourceScheduling.ToString()] != null)
+                m_iLicenseID = Int32.Parse(m_oAppObject.User.LicenseIDs[ZALDETIA.CommonLibrary.LicensedModules.ResourceScheduling.ToString()].Value);
             else
                 m_iLicenseID = 0;
 

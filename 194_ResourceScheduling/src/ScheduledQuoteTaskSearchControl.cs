@@ -421,7 +421,7 @@ namespace ResourceScheduling
         {
             dgvSearchResults.Columns.Add(DataGridViewHelper.MakeImageColumn("Rush", "Rush", true));
             dgvSearchResults.Columns.Add(DataGridViewHelper.MakeTextColumn("QuoteNumber", "Quote #", true));
-            dgvSearchResults.Columns.Add(new DataGridViewEnumLookupColumn<Quotation.QuoteStatus>("Status", "Quote Status"));
+            dgvSearchResults.Columns.Add(new DataGridViewEnumLookupColumn<ZALDETIA.CommonLibrary.Quotation.QuoteStatus>("Status", "Quote Status"));
             dgvSearchResults.Columns.Add(new DataGridViewEnumLookupColumn<AppointmentType>("ServiceType", "Service"));
             dgvSearchResults.Columns.Add(DataGridViewHelper.MakeTextColumn("ClientName", "Client", true));
             dgvSearchResults.Columns.Add(DataGridViewHelper.MakeTextColumn("ClientIntegrationID", "ClientID", true));

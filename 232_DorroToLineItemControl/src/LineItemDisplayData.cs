@@ -1011,7 +1011,7 @@ namespace DorroTo.LineItemControl
 					break;
 
 				// Comments can be edited if the text is different
-				case LineItemDisplayColumns.Comment:
+				case LineItemDisplayColumns.CommentRoom:
 					if (EditedText != Comment)
 						allowEdit = true;
 					break;
@@ -1087,7 +1087,7 @@ namespace DorroTo.LineItemControl
 					}
 					break;
 
-				case LineItemDisplayColumns.SKUText:
+				case LineItemDisplayColumns.SKUIdentifier:
 					if (EditedText != SKUIdentifier)
 						allowEdit = true;
 					break;
@@ -1159,7 +1159,7 @@ namespace DorroTo.LineItemControl
 			// Check to see if the column is editable
 			switch (type)
 			{
-				case LineItemDisplayColumns.Comment:
+				case LineItemDisplayColumns.CommentRoom:
 					// Disable if not a line or line master
 					if (LineItemMaster == null || LineItem == null)
 					{
@@ -1330,7 +1330,7 @@ namespace DorroTo.LineItemControl
 				// The order of the three guards matters. Any earlier "false" from the locked or
 				// status checks is not overridden by the later ones, because each guard only ever
 				// sets false.
-				case LineItemDisplayColumns.Rejected:
+				case LineItemDisplayColumns.Reject:
 					if (SharedResources.Settings.ShowRejectedColumn && SharedResources.Settings.Quote.Status != QuoteStatus.Rejected)
 					{
 						toReturn = true;
@@ -1338,7 +1338,7 @@ namespace DorroTo.LineItemControl
 					break;
 
 				// SKU Look up is editable when the column is shown
-				case LineItemDisplayColumns.SKUText:
+				case LineItemDisplayColumns.SKUIdentifier:
 					if (SharedResources.Settings.ShowSKUIdentifierColumn)
 					{
 						toReturn = true;
@@ -1565,18 +1565,18 @@ namespace DorroTo.LineItemControl
 						// configurator types show no version.
 						if (LineItemMaster != null && LineItemMaster.LineItemCount() > 0)
 						{
-							if (LineItemMaster.LineItems[0].ConfiguratorType == ConfiguratorTypes.Wizard ||
-								LineItemMaster.LineItems[0].ConfiguratorType == ConfiguratorTypes.CatalogItem)
+							if (((clsLineItem)LineItemMaster.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Wizard ||
+								((clsLineItem)LineItemMaster.LineItems[0]).ConfiguratorType == ConfiguratorTypes.CatalogItem)
 							{
 
 							    int pkToUse = LineItemMaster.HasAssessmentWithoutConfiguration() ? LineItemMaster.TouchQuote.AssessmentProductKnowledgeVer : LineItemMaster.ProductKnowledgeVer;
 							    if (SharedResources.Settings.AppObject != null && (SharedResources.Settings.AppObject.ConfiguratorLatestVersions != null &&
-							                                                      SharedResources.Settings.AppObject.ConfiguratorLatestVersions.ContainsKey(LineItemMaster.LineItems[0].ConfiguratorType)))
+							                                                      SharedResources.Settings.AppObject.ConfiguratorLatestVersions.ContainsKey(((clsLineItem)LineItemMaster.LineItems[0]).ConfiguratorType)))
 							    {
-							        if (SharedResources.Settings.AppObject.ConfiguratorLatestVersions[LineItemMaster.LineItems[0].ConfiguratorType] == pkToUse || LineItemMaster.IsDealerVendorLine)
+							        if (SharedResources.Settings.AppObject.ConfiguratorLatestVersions[((clsLineItem)LineItemMaster.LineItems[0]).ConfiguratorType] == pkToUse || LineItemMaster.IsDealerVendorLine)
 							            return pkToUse.ToString();
 
-							        return pkToUse.ToString() + "/" + SharedResources.Settings.AppObject.ConfiguratorLatestVersions[LineItemMaster.LineItems[0].ConfiguratorType].ToString();
+							        return pkToUse.ToString() + "/" + SharedResources.Settings.AppObject.ConfiguratorLatestVersions[((clsLineItem)LineItemMaster.LineItems[0]).ConfiguratorType].ToString();
 							    }
 
 							    return pkToUse.ToString();
@@ -1930,20 +1930,20 @@ namespace DorroTo.LineItemControl
 				{
 					case LineItemDisplayType.LineItem:
 						if (LineItem != null)
-							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Manufacturer, LineItemPriceCategory.List, UseTwoStepPrice, TwoStepUser, ref sManList), sManList);
+							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Manufacturer, LineItemPriceCategory.ListPrice, UseTwoStepPrice, TwoStepUser, ref sManList), sManList);
 						return "---";
 
 					case LineItemDisplayType.LineItemMaster:
 						if (LineItemMaster != null)
-							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Manufacturer, LineItemPriceCategory.List, UseTwoStepPrice, TwoStepUser, ref sManList), sManList);
+							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Manufacturer, LineItemPriceCategory.ListPrice, UseTwoStepPrice, TwoStepUser, ref sManList), sManList);
 						return "---";
 
 					case LineItemDisplayType.SetupCharge:
 						if (LineItem != null)
-							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Manufacturer, LineItemPriceCategory.List, UseTwoStepPrice, TwoStepUser, ref sManList), sManList);
+							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Manufacturer, LineItemPriceCategory.ListPrice, UseTwoStepPrice, TwoStepUser, ref sManList), sManList);
 
 						if (LineItemMaster != null)
-							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Manufacturer, LineItemPriceCategory.List, UseTwoStepPrice, TwoStepUser, ref sManList), sManList);
+							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Manufacturer, LineItemPriceCategory.ListPrice, UseTwoStepPrice, TwoStepUser, ref sManList), sManList);
 
 						return "---";
 				}
@@ -1964,20 +1964,20 @@ namespace DorroTo.LineItemControl
 				{
 					case LineItemDisplayType.LineItem:
 						if (LineItem != null)
-							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Manufacturer, LineItemPriceCategory.Extended, UseTwoStepPrice, TwoStepUser, ref sExt), sExt);
+							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Manufacturer, LineItemPriceCategory.ExtendedPrice, UseTwoStepPrice, TwoStepUser, ref sExt), sExt);
 						return "---";
 
 					case LineItemDisplayType.LineItemMaster:
 						if (LineItemMaster != null)
-							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Manufacturer, LineItemPriceCategory.Extended, UseTwoStepPrice, TwoStepUser, ref sExt), sExt);
+							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Manufacturer, LineItemPriceCategory.ExtendedPrice, UseTwoStepPrice, TwoStepUser, ref sExt), sExt);
 						return "---";
 
 					case LineItemDisplayType.SetupCharge:
 						if (LineItem != null)
-							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Manufacturer, LineItemPriceCategory.Extended, UseTwoStepPrice, TwoStepUser, ref sExt), sExt);
+							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Manufacturer, LineItemPriceCategory.ExtendedPrice, UseTwoStepPrice, TwoStepUser, ref sExt), sExt);
 
 						if (LineItemMaster != null)
-							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Manufacturer, LineItemPriceCategory.Extended, UseTwoStepPrice, TwoStepUser, ref sExt), sExt);
+							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Manufacturer, LineItemPriceCategory.ExtendedPrice, UseTwoStepPrice, TwoStepUser, ref sExt), sExt);
 						return "---";
 				}
 				return "---";
@@ -2031,21 +2031,21 @@ namespace DorroTo.LineItemControl
 				{
 					case LineItemDisplayType.LineItem:
 						if (LineItem != null)
-							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Dealer, LineItemPriceCategory.List, UseTwoStepPrice, TwoStepUser, ref sDealList), sDealList);
+							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Dealer, LineItemPriceCategory.ListPrice, UseTwoStepPrice, TwoStepUser, ref sDealList), sDealList);
 
 						return "---";
 
 					case LineItemDisplayType.LineItemMaster:
 						if (LineItemMaster != null)
-							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Dealer, LineItemPriceCategory.List, UseTwoStepPrice, TwoStepUser, ref sDealList), sDealList);
+							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Dealer, LineItemPriceCategory.ListPrice, UseTwoStepPrice, TwoStepUser, ref sDealList), sDealList);
 						return "---";
 
 					case LineItemDisplayType.SetupCharge:
 						if (LineItem != null)
-							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Dealer, LineItemPriceCategory.List, UseTwoStepPrice, TwoStepUser, ref sDealList), sDealList);
+							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Dealer, LineItemPriceCategory.ListPrice, UseTwoStepPrice, TwoStepUser, ref sDealList), sDealList);
 
 						if (LineItemMaster != null)
-							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Dealer, LineItemPriceCategory.List, UseTwoStepPrice, TwoStepUser, ref sDealList), sDealList);
+							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Dealer, LineItemPriceCategory.ListPrice, UseTwoStepPrice, TwoStepUser, ref sDealList), sDealList);
 
 						return "---";
 				}
@@ -2065,21 +2065,21 @@ namespace DorroTo.LineItemControl
 				{
 					case LineItemDisplayType.LineItem:
 						if (LineItem != null)
-							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Dealer, LineItemPriceCategory.Extended, UseTwoStepPrice, TwoStepUser, ref sDealExtended), sDealExtended);
+							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Dealer, LineItemPriceCategory.ExtendedPrice, UseTwoStepPrice, TwoStepUser, ref sDealExtended), sDealExtended);
 						return "---";
 
 					case LineItemDisplayType.LineItemMaster:
 						if (LineItemMaster != null)
-							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Dealer, LineItemPriceCategory.Extended, UseTwoStepPrice, TwoStepUser, ref sDealExtended), sDealExtended);
+							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Dealer, LineItemPriceCategory.ExtendedPrice, UseTwoStepPrice, TwoStepUser, ref sDealExtended), sDealExtended);
 
 						return "---";
 
 					case LineItemDisplayType.SetupCharge:
 						if (LineItem != null)
-							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Dealer, LineItemPriceCategory.Extended, UseTwoStepPrice, TwoStepUser, ref sDealExtended), sDealExtended);
+							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Dealer, LineItemPriceCategory.ExtendedPrice, UseTwoStepPrice, TwoStepUser, ref sDealExtended), sDealExtended);
 
 						if (LineItemMaster != null)
-							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Dealer, LineItemPriceCategory.Extended, UseTwoStepPrice, TwoStepUser, ref sDealExtended), sDealExtended);
+							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Dealer, LineItemPriceCategory.ExtendedPrice, UseTwoStepPrice, TwoStepUser, ref sDealExtended), sDealExtended);
 
 						return "---";
 				}
@@ -2134,21 +2134,21 @@ namespace DorroTo.LineItemControl
 				{
 					case LineItemDisplayType.LineItem:
 						if (LineItem != null)
-							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Customer, LineItemPriceCategory.List, UseTwoStepPrice, TwoStepUser, ref sDisplay), sDisplay);
+							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Customer, LineItemPriceCategory.ListPrice, UseTwoStepPrice, TwoStepUser, ref sDisplay), sDisplay);
 						return "---";
 
 					case LineItemDisplayType.LineItemMaster:
 						if (LineItemMaster != null)
-							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Customer, LineItemPriceCategory.List, UseTwoStepPrice, TwoStepUser, ref sDisplay), sDisplay);
+							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Customer, LineItemPriceCategory.ListPrice, UseTwoStepPrice, TwoStepUser, ref sDisplay), sDisplay);
 
 						return "---";
 
 					case LineItemDisplayType.SetupCharge:
 						if (LineItem != null)
-							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Customer, LineItemPriceCategory.List, UseTwoStepPrice, TwoStepUser, ref sDisplay), sDisplay);
+							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Customer, LineItemPriceCategory.ListPrice, UseTwoStepPrice, TwoStepUser, ref sDisplay), sDisplay);
 
 						if (LineItemMaster != null)
-							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Customer, LineItemPriceCategory.List, UseTwoStepPrice, TwoStepUser, ref sDisplay), sDisplay);
+							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Customer, LineItemPriceCategory.ListPrice, UseTwoStepPrice, TwoStepUser, ref sDisplay), sDisplay);
 
 						return "---";
 				}
@@ -2168,21 +2168,21 @@ namespace DorroTo.LineItemControl
 				{
 					case LineItemDisplayType.LineItem:
 						if (LineItem != null)
-							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Customer, LineItemPriceCategory.Extended, UseTwoStepPrice, TwoStepUser, ref sDisplay), sDisplay);
+							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Customer, LineItemPriceCategory.ExtendedPrice, UseTwoStepPrice, TwoStepUser, ref sDisplay), sDisplay);
 						return "---";
 
 					case LineItemDisplayType.LineItemMaster:
 						if (LineItemMaster != null)
-							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Customer, LineItemPriceCategory.Extended, UseTwoStepPrice, TwoStepUser, ref sDisplay), sDisplay);
+							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Customer, LineItemPriceCategory.ExtendedPrice, UseTwoStepPrice, TwoStepUser, ref sDisplay), sDisplay);
 
 						return "---";
 
 					case LineItemDisplayType.SetupCharge:
 						if (LineItem != null)
-							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Customer, LineItemPriceCategory.Extended, UseTwoStepPrice, TwoStepUser, ref sDisplay), sDisplay);
+							return GetPricingString(PricingDisplayInformationForLineItem(LineItemPriceType.Customer, LineItemPriceCategory.ExtendedPrice, UseTwoStepPrice, TwoStepUser, ref sDisplay), sDisplay);
 
 						if (LineItemMaster != null)
-							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Customer, LineItemPriceCategory.Extended, UseTwoStepPrice, TwoStepUser, ref sDisplay), sDisplay);
+							return GetPricingString(PricingDisplayInformationForLineItemMaster(LineItemPriceType.Customer, LineItemPriceCategory.ExtendedPrice, UseTwoStepPrice, TwoStepUser, ref sDisplay), sDisplay);
 
 						return "---";
 				}
@@ -2285,27 +2285,27 @@ namespace DorroTo.LineItemControl
                             if (LineItem.LINotes != null && LineItem.LINotes.Length > 0)
                             {
                                 // Create the image that has notes
-                                imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.NotesLinked), IconTypes.LineItemNotes, CreateIconToolTip(LineItemControlImages.NotesLinked)));
+                                imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.HaveNotes), IconTypes.LineItemNotes, CreateIconToolTip(LineItemControlImages.HaveNotes)));
                             }
                             else
                             {
                                 // Create the image that has no notes
-                                imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.NotesNotLinked), IconTypes.LineItemNotes, CreateIconToolTip(LineItemControlImages.NotesNotLinked)));
+                                imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.NoNotes), IconTypes.LineItemNotes, CreateIconToolTip(LineItemControlImages.NoNotes)));
                             }
                         }
 						if (LineItem.PreFinished || LineItem.PKPreFinished)
 						{
-							imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.IsPreFinished), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.IsPreFinished)));
+							imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.PreFinished), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.PreFinished)));
 						}
 						if (!SharedResources.Settings.AppObject.AppConfig.HideValueAddedLineIcon)
 						{
 							if (HasValueAddItems())
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.ValueAddedLinked), IconTypes.ValueAdd, CreateIconToolTip(LineItemControlImages.ValueAddedLinked)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPValueAddLinePresent), IconTypes.ValueAdd, CreateIconToolTip(LineItemControlImages.XPValueAddLinePresent)));
 							}
 							else
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.ValueAddedNotLinked), IconTypes.ValueAdd, CreateIconToolTip(LineItemControlImages.ValueAddedNotLinked)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPValueAddLineNotPresent), IconTypes.ValueAdd, CreateIconToolTip(LineItemControlImages.XPValueAddLineNotPresent)));
 							}
 						}
 
@@ -2314,39 +2314,39 @@ namespace DorroTo.LineItemControl
 						{
 							if (LineItem.ManufacturingStatus == 1)
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.ManufacturingStatusScheduled), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.ManufacturingStatusScheduled)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPMfgStatusScheduled), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPMfgStatusScheduled)));
 							}
 							else if (LineItem.ManufacturingStatus == 5)
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.ManufacturingStatusInProduction), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.ManufacturingStatusInProduction)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPMfgStatusInProduction), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPMfgStatusInProduction)));
 							}
 							else if (LineItem.ManufacturingStatus == 2)
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.ManufacturingStatusManufactured), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.ManufacturingStatusManufactured)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPMfgStatusManufactured), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPMfgStatusManufactured)));
 							}
 							else if (LineItem.ManufacturingStatus == 3)
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.ManufacturingStatusShipped), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.ManufacturingStatusShipped)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPMfgStatusShipped), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPMfgStatusShipped)));
 							}
 							else if (LineItem.ManufacturingStatus == 6)
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.ManufacturingStatusInvoiced), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.ManufacturingStatusInvoiced)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPMfgStatusInvoiced), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPMfgStatusInvoiced)));
 							}
 							else if (LineItem.ManufacturingStatus == 7 || LineItem.ManufacturingStatus == 9)
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.ManufacturingStatusCanceled), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.ManufacturingStatusCanceled)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPMfgStatusCanceled), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPMfgStatusCanceled)));
 							}
 							else if (LineItem.ManufacturingStatus == 4)
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.ManufacturingStatusWaitingforparts), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.ManufacturingStatusWaitingforparts)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPMfgStatusWaitingForParts), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPMfgStatusWaitingForParts)));
 							}
 							else if (LineItem.ManufacturingStatus == 8)
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.ManufacturingStatusUnknown), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.ManufacturingStatusUnknown)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPMfgStatusUnkown), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPMfgStatusUnkown)));
 							}
 							else if (LineItem.ManufacturingStatus == 10)
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.ManufacturingStatusBackOrdered), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.ManufacturingStatusBackOrdered)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPMfgStatusBackordered), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPMfgStatusBackordered)));
 							}
 						}
 
@@ -2355,11 +2355,11 @@ namespace DorroTo.LineItemControl
 						{
 							if (LineItem.ManufacturerPricingLocked)
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.LineManufacturingPricingLock), IconTypes.PriceLock, CreateIconToolTip(LineItemControlImages.LineManufacturingPricingLock)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPPriceLocked), IconTypes.PriceLock, CreateIconToolTip(LineItemControlImages.XPPriceLocked)));
 							}
 							else
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.LineManufacturingPricingNotLocked), IconTypes.PriceLock, CreateIconToolTip(LineItemControlImages.LineManufacturingPricingNotLocked)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPPriceUnLocked), IconTypes.PriceLock, CreateIconToolTip(LineItemControlImages.XPPriceUnLocked)));
 							}
 						}
 
@@ -2383,16 +2383,16 @@ namespace DorroTo.LineItemControl
 							// Put in the assembly icon stuff
 							switch (LineItem.AssemblyType)
 							{
-								case AssemblyTypes.Manufacturer:
-									imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.ManufacturerAssembled), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.ManufacturerAssembled)));
+								case AssemblyTypes.ManufacturerAssembled:
+									imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPPA), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPPA)));
 									break;
 
-								case AssemblyTypes.Branched:
-									imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.BranchedAssembled), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.BranchedAssembled)));
+								case AssemblyTypes.ClientAssembled:
+									imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPBA), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPBA)));
 									break;
 
-								case AssemblyTypes.Split:
-									imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.BranchedFinished), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.BranchedFinished)));
+								case AssemblyTypes.ClientFinished:
+									imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPBF), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPBF)));
 									break;
 							}
 						}
@@ -2402,19 +2402,19 @@ namespace DorroTo.LineItemControl
 						{
 							if (LineItem.StopType == StopTypeEnum.BlockingError)
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.ErrorIcon), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.ErrorIcon)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.HardError), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.HardError)));
 							}
 							else if (LineItem.StopType == StopTypeEnum.Warnings)
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.WarningIcon), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.WarningIcon)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.SoftError), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.SoftError)));
 							}
 							else if (LineItem.StopType == StopTypeEnum.CertificationStop)
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.WarningIconCertification), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.WarningIconCertification)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPDontAllowCertify), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPDontAllowCertify)));
 							}
 							else if (LineItem.StopType == StopTypeEnum.OrderingStop)
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.WarningIconOrdering), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.WarningIconOrdering)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPDontAllowOrder), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPDontAllowOrder)));
 							}
 						}
 
@@ -2423,11 +2423,11 @@ namespace DorroTo.LineItemControl
 						{
 							if (LineItem.Backordered)
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.LineIsBackordered), IconTypes.Backorder, CreateIconToolTip(LineItemControlImages.LineIsBackordered)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPBackordered), IconTypes.Backorder, CreateIconToolTip(LineItemControlImages.XPBackordered)));
 							}
 							else
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.LineIsNotBackordered), IconTypes.Backorder, CreateIconToolTip(LineItemControlImages.LineIsNotBackordered)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPNotBackordered), IconTypes.Backorder, CreateIconToolTip(LineItemControlImages.XPNotBackordered)));
 							}
 						}
 
@@ -2440,13 +2440,13 @@ namespace DorroTo.LineItemControl
 						// Check to see if this is a service line with no children
 						if (LineItemMaster.LineItems.Count == 1 && AllowServiceLine(LineItemMaster))
 						{
-							imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.ServiceLine), IconTypes.ServiceLine, CreateIconToolTip(LineItemControlImages.ServiceLine)));
+							imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPServiceOrder), IconTypes.ServiceLine, CreateIconToolTip(LineItemControlImages.XPServiceOrder)));
 						}
 
 						// Check to see if PK is available
 						if (!IsPKAvailable())
 						{
-							imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.PKMissingIcon), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.PKMissingIcon)));
+							imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPMissingPK), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPMissingPK)));
 
 						}
 						// Check to see rather or not, the line has installation charges
@@ -2454,11 +2454,11 @@ namespace DorroTo.LineItemControl
 						{
 							if (LineItem.InstallationCharges != null && LineItem.InstallationCharges.HasCharges())
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.HasInstallationCharges), IconTypes.InstallationCharges, CreateIconToolTip(LineItemControlImages.HasInstallationCharges)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPInstallation), IconTypes.InstallationCharges, CreateIconToolTip(LineItemControlImages.XPInstallation)));
 							}
 							else
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.HasNoInstallationCharges), IconTypes.InstallationCharges, CreateIconToolTip(LineItemControlImages.HasNoInstallationCharges)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPInstallationNo), IconTypes.InstallationCharges, CreateIconToolTip(LineItemControlImages.XPInstallationNo)));
 							}
 						}
 						// Check to see rather or not, the line has held items
@@ -2466,11 +2466,11 @@ namespace DorroTo.LineItemControl
 						{
 							if (LineItem.HeldItems != null && LineItem.HeldItems.HasItems())
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.HeldItems), IconTypes.HeldItems, CreateIconToolTip(LineItemControlImages.HeldItems)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPHeldItems), IconTypes.HeldItems, CreateIconToolTip(LineItemControlImages.XPHeldItems)));
 							}
 							else
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.NoHeldItems), IconTypes.HeldItems, CreateIconToolTip(LineItemControlImages.NoHeldItems)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPHeldItemsNo), IconTypes.HeldItems, CreateIconToolTip(LineItemControlImages.XPHeldItemsNo)));
 							}
 						}
 
@@ -2481,30 +2481,30 @@ namespace DorroTo.LineItemControl
 						{
 							if (LineItem.SentToBackendSystem)
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.LineIsIntegrated), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.LineIsIntegrated)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPSentToBackendSystem), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPSentToBackendSystem)));
 							}
 							else
 							{
-								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.LineIsNotIntegrated), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.LineIsNotIntegrated)));
+								imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPNotSentToBackendSystem), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPNotSentToBackendSystem)));
 							}
 						}
 
 						// Display the Extended Install and Warranty icon
 						if (LineItem.ExtendedInstallWarranty == true)
 						{
-							imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.ExtendInstallWarrantyStatus), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.ExtendInstallWarrantyStatus)));
+							imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPExtendedWarranty), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPExtendedWarranty)));
 						}
 					}
 					else if (LineItemMaster != null)
 					{
 						if (LineItemMaster.LineItems.Count > 1 && AllowServiceLine(LineItemMaster))
 						{
-							imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.ServiceLine), IconTypes.ServiceLine, CreateIconToolTip(LineItemControlImages.ServiceLine)));
+							imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPServiceOrder), IconTypes.ServiceLine, CreateIconToolTip(LineItemControlImages.XPServiceOrder)));
 						}
 
 						if (!IsPKAvailable())
 						{
-							imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.PKMissingIcon), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.PKMissingIcon)));
+							imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPMissingPK), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPMissingPK)));
 						}
 						HandleAttachmentIcon(imageList);
 					}
@@ -2521,7 +2521,7 @@ namespace DorroTo.LineItemControl
                         {
                             if (LineItem.IsRemake)
                             {
-                                imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.LineIsRemake), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.LineIsRemake)));
+                                imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPIsRemake), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPIsRemake)));
                             }
                         }
                         else if (LineItem == null && LineItemMaster != null && LineItemMaster.LineItems.Count > 0)
@@ -2530,7 +2530,7 @@ namespace DorroTo.LineItemControl
                             {
                                 if (oLI.IsRemake)
                                 {
-                                    imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.LineIsRemake), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.LineIsRemake)));
+                                    imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(LineItemControlImages.XPIsRemake), IconTypes.NoEvent, CreateIconToolTip(LineItemControlImages.XPIsRemake)));
                                     break;
                                 }
                             }
@@ -2567,7 +2567,7 @@ namespace DorroTo.LineItemControl
 						}
 					}
 				}
-				LineItemControlImages attachment = attachmentsFound ? LineItemControlImages.LineHasAttachments : LineItemControlImages.LineDoesNotHaveAttachments;
+				LineItemControlImages attachment = attachmentsFound ? LineItemControlImages.XPAttachment : LineItemControlImages.XPNoAttachment;
 				imageList.Add(CreateIcon(SharedResources.Settings.LineItemAndLineItemMasterImages.GetLineItemImage(attachment), IconTypes.Attachments, CreateIconToolTip(attachment)));
 			}
 		}
@@ -2683,7 +2683,7 @@ namespace DorroTo.LineItemControl
             foreach (var lineInfo in LineInfo)
             {
                 string unused = string.Empty;
-                if (lineInfo.PricingDisplayInformationForLineItemMaster(LineItemPriceType.Customer, LineItemPriceCategory.Extended, lineInfo.UseTwoStepPrice, lineInfo.TwoStepUser, ref unused) == LineItemPricingDisplayType.Calculated)
+                if (lineInfo.PricingDisplayInformationForLineItemMaster(LineItemPriceType.Customer, LineItemPriceCategory.ExtendedPrice, lineInfo.UseTwoStepPrice, lineInfo.TwoStepUser, ref unused) == LineItemPricingDisplayType.Calculated)
                 {
                     var liLine = lineInfo.LineItem;
                     double customerExtended;
@@ -2731,22 +2731,22 @@ namespace DorroTo.LineItemControl
 		{
 			switch (type)
 			{
-				case LineItemControlImages.NotesLinked:
+				case LineItemControlImages.HaveNotes:
 					return LineItemControlResources.Strings.Thislinehasassociatednotesclickheretoviewthem;
 
-				case LineItemControlImages.NotesNotLinked:
+				case LineItemControlImages.NoNotes:
 					return LineItemControlResources.Strings.Thislinehasnoassociatednotesclickheretoadd;
 
-				case LineItemControlImages.IsPreFinished:
+				case LineItemControlImages.PreFinished:
 					return LineItemControlResources.Strings.Thislineisprefinished;
 
-				case LineItemControlImages.LineHasAttachments:
+				case LineItemControlImages.XPAttachment:
 					return LineItemControlResources.Strings.Thislinecontainsattachmentsclickheretoviewtheattachments;
 
-				case LineItemControlImages.BranchedAssembled:
+				case LineItemControlImages.XPBA:
 					return LineItemControlResources.Strings.Thislineisbranchedassembled;
 
-				case LineItemControlImages.LineIsBackordered:
+				case LineItemControlImages.XPBackordered:
                     if (SharedResources.Settings.AppObject.AppConfig.UtilizeSourceLIMForBackorders)
                     {
                         // With source backorders enabled, the tooltip names the master that
@@ -2760,48 +2760,48 @@ namespace DorroTo.LineItemControl
                     }
                     return LineItemControlResources.Strings.Thislineisbackordered;
 
-				case LineItemControlImages.BranchedFinished:
+				case LineItemControlImages.XPBF:
 					return LineItemControlResources.Strings.Thislineisbranchfinished;
 
-				case LineItemControlImages.HeldItems:
+				case LineItemControlImages.XPHeldItems:
 					return LineItemControlResources.Strings.Thislineitemcurrentlyhashelditemsclickheretoviewandeditthoseitems;
-				case LineItemControlImages.NoHeldItems:
+				case LineItemControlImages.XPHeldItemsNo:
 					return LineItemControlResources.Strings.Thislineitemcurrentlyhasnohelditemsclickheretoaddhelditems;
 
-				case LineItemControlImages.HasInstallationCharges:
+				case LineItemControlImages.XPInstallation:
 					return LineItemControlResources.Strings.Thislineitemcurrentlyhasinstallationchargesclickheretoviewandeditthosecharges;
-				case LineItemControlImages.HasNoInstallationCharges:
+				case LineItemControlImages.XPInstallationNo:
 					return LineItemControlResources.Strings.Thislineitemcurrentlyhasnoinstallationchargesclickheretoaddinstallationcharges;
 
-				case LineItemControlImages.ManufacturingStatusBackOrdered:
+				case LineItemControlImages.XPMfgStatusBackordered:
 					return LineItemControlResources.Strings.ManufacturingstatusBackOrdered;
 
-				case LineItemControlImages.ManufacturingStatusCanceled:
+				case LineItemControlImages.XPMfgStatusCanceled:
 					return LineItemControlResources.Strings.ManufacturingstatusCanceled;
 
-				case LineItemControlImages.ManufacturingStatusInProduction:
+				case LineItemControlImages.XPMfgStatusInProduction:
 					return LineItemControlResources.Strings.ManufacturingstatusInProduction;
 
-				case LineItemControlImages.ManufacturingStatusInvoiced:
+				case LineItemControlImages.XPMfgStatusInvoiced:
 					return LineItemControlResources.Strings.ManufacturingstatusInvoiced;
 
-				case LineItemControlImages.ManufacturingStatusManufactured:
+				case LineItemControlImages.XPMfgStatusManufactured:
 					return LineItemControlResources.Strings.ManufacturingstatusManufactured;
 
-				case LineItemControlImages.ManufacturingStatusScheduled:
+				case LineItemControlImages.XPMfgStatusScheduled:
 					return LineItemControlResources.Strings.ManufacturingstatusScheduled;
 
-				case LineItemControlImages.ManufacturingStatusShipped:
+				case LineItemControlImages.XPMfgStatusShipped:
 					return LineItemControlResources.Strings.ManufacturingstatusShipped;
 
-				case LineItemControlImages.ManufacturingStatusUnknown:
+				case LineItemControlImages.XPMfgStatusUnkown:
 					return LineItemControlResources.Strings.ManufacturingstatusUnknown;
 
-				case LineItemControlImages.ManufacturingStatusWaitingforparts:
+				case LineItemControlImages.XPMfgStatusWaitingForParts:
 					return LineItemControlResources.Strings.ManufacturingstatusWaitingforparts;
 
-				case LineItemControlImages.PKMissingIcon:
-					if (SharedResources.Settings.AppObject != null && SharedResources.Settings.AppObject.AppConfig.UseSharedAppFolderForTerminalServices && CommonLibrary.TerminalServer.TerminalServer.IsTerminalSession())
+				case LineItemControlImages.XPMissingPK:
+					if (SharedResources.Settings.AppObject != null && SharedResources.Settings.AppObject.AppConfig.UseSharedAppFolderForTerminalServices && ZALDETIA.CommonLibrary.TerminalServer.TerminalServer.IsTerminalSession())
 					{
 						return SharedResources.Settings.AppObject.AppConfig.TerminalServerMissingPKInstruction;
 					}
@@ -2813,56 +2813,56 @@ namespace DorroTo.LineItemControl
 							LineItemControlResources.Strings.MaybedownloadedviatoolsPKManagement;
 					}
 
-				case LineItemControlImages.LineDoesNotHaveAttachments:
+				case LineItemControlImages.XPNoAttachment:
 					return LineItemControlResources.Strings.Thislinedoesnotcontainattachmentsclickheretoaddattachments;
 
-				case LineItemControlImages.LineIsNotBackordered:
+				case LineItemControlImages.XPNotBackordered:
 					return LineItemControlResources.Strings.Thislineisnotbackordered;
 
 				case LineItemControlImages.SpecialUnitDrawingSet:
 					return LineItemControlResources.Strings.Thislinehasanoverriddenspecialorderdrawing;
 
-				case LineItemControlImages.ManufacturerAssembled:
+				case LineItemControlImages.XPPA:
 					return LineItemControlResources.Strings.Thislineismanufactureassembled;
 
-				case LineItemControlImages.LineManufacturingPricingLock:
+				case LineItemControlImages.XPPriceLocked:
 					return LineItemControlResources.Strings.Thislinehasbeenpricelocked;
 
-				case LineItemControlImages.LineManufacturingPricingNotLocked:
+				case LineItemControlImages.XPPriceUnLocked:
 					return LineItemControlResources.Strings.Thislinehasnotbeenpricelocked;
 
-				case LineItemControlImages.ServiceLine:
+				case LineItemControlImages.XPServiceOrder:
 					return LineItemControlResources.Strings.Clickheretomodifiyservicelineinformation;
 
-				case LineItemControlImages.ValueAddedNotLinked:
+				case LineItemControlImages.XPValueAddLineNotPresent:
 					return LineItemControlResources.Strings.Thislinehasnoassociatedvalueaddedlinesclickheretoaddsome;
 
-				case LineItemControlImages.ValueAddedLinked:
+				case LineItemControlImages.XPValueAddLinePresent:
 					return LineItemControlResources.Strings.Thislinehasassociatedvalueaddedlinesclickheretoedit;
 
-				case LineItemControlImages.ErrorIcon:
+				case LineItemControlImages.HardError:
 					return LineItemControlResources.Strings.ThislineconfigurationhaserrorsPleaseeditthelineandfixaccordingly;
 
-				case LineItemControlImages.WarningIcon:
+				case LineItemControlImages.SoftError:
 					return LineItemControlResources.Strings.ThislinesconfigurationhaswarningsYoumayeditthelinetoviewmoredetails;
 
-				case LineItemControlImages.WarningIconCertification:
+				case LineItemControlImages.XPDontAllowCertify:
 					return LineItemControlResources.Strings.ThislinesconfigurationhaswarningsthatpreventcertificationPleaseeditthelineandfixaccordingly;
 
-				case LineItemControlImages.WarningIconOrdering:
+				case LineItemControlImages.XPDontAllowOrder:
 					return LineItemControlResources.Strings.ThislinesconfigurationhaswarningsthatpreventorderingPleaseeditthelineandfixaccordingly;
 
-				case LineItemControlImages.LineIsIntegrated:
+				case LineItemControlImages.XPSentToBackendSystem:
 					return LineItemControlResources.Strings.Thislinehasbeenintegrated;
 
 
-				case LineItemControlImages.LineIsNotIntegrated:
+				case LineItemControlImages.XPNotSentToBackendSystem:
 					return LineItemControlResources.Strings.Thislinehasnotbeenintegrated;
 
-				case LineItemControlImages.ExtendInstallWarrantyStatus:
+				case LineItemControlImages.XPExtendedWarranty:
 					return LineItemControlResources.Strings.ExtendedWarrantyToolTip;
 				
-                case LineItemControlImages.LineIsRemake:
+                case LineItemControlImages.XPIsRemake:
                     return GetOriginalOrderNumberForToolTip();
 
                 case LineItemControlImages.RepricedLineIcon:
@@ -3122,7 +3122,7 @@ namespace DorroTo.LineItemControl
 			if (oLIM.LineItems.Count > 0)
 			{
 				// Eligibility depends only on the first child's configurator type.
-				switch (oLIM.LineItems[0].ConfiguratorType)
+				switch (((clsLineItem)oLIM.LineItems[0]).ConfiguratorType)
 				{
 					case ConfiguratorTypes.Wizard:
 					case ConfiguratorTypes.Completion: // supports linking service line off of completion lines
@@ -3201,7 +3201,7 @@ namespace DorroTo.LineItemControl
 		{
 			double dblTemp = 0;
 
-			if (PriceCategory == LineItemPriceCategory.List)
+			if (PriceCategory == LineItemPriceCategory.ListPrice)
 			{
 				// We have a list type
 				if (PriceType == LineItemPriceType.Customer)
@@ -3239,7 +3239,7 @@ namespace DorroTo.LineItemControl
 							dblTemp = m_oLineItemPricing.Calculated.CtrPrice;
 						}
 					}
-					else if (PriceCategory == LineItemPriceCategory.Extended)
+					else if (PriceCategory == LineItemPriceCategory.ExtendedPrice)
 					{
 						if (UseTwoStepPrice)
 						{
@@ -3267,7 +3267,7 @@ namespace DorroTo.LineItemControl
 							dblTemp = m_oLineItemPricing.Calculated.DlrPrice;
 						}
 					}
-					else if (PriceCategory == LineItemPriceCategory.Extended)
+					else if (PriceCategory == LineItemPriceCategory.ExtendedPrice)
 					{
 						if (TwoStepUser)
 						{
@@ -3286,7 +3286,7 @@ namespace DorroTo.LineItemControl
 					{
 						dblTemp = m_oLineItemPricing.Calculated.MfrPrice;
 					}
-					else if (PriceCategory == LineItemPriceCategory.Extended)
+					else if (PriceCategory == LineItemPriceCategory.ExtendedPrice)
 					{
 						dblTemp = m_oLineItemPricing.Calculated.MfrExtdPrice;
 					}
@@ -3308,7 +3308,7 @@ namespace DorroTo.LineItemControl
 		private LineItemPricingDisplayType PricingDisplayInformationForLineItem(LineItemPriceType PriceType, LineItemPriceCategory PriceCategory, Boolean TwoStep, Boolean TwoStepUser, ref string DefaultPrice)
 		{
 			// Enter the calculated data, distinguishing between two steps and normal
-			if (PriceCategory == LineItemPriceCategory.List)
+			if (PriceCategory == LineItemPriceCategory.ListPrice)
 			{
 				// We have a list type
 				if (PriceType == LineItemPriceType.Customer)
@@ -3343,7 +3343,7 @@ namespace DorroTo.LineItemControl
 							DefaultPrice = m_oLineItemPricing.Display.CtrPrice;
 						}
 					}
-					else if (PriceCategory == LineItemPriceCategory.Extended)
+					else if (PriceCategory == LineItemPriceCategory.ExtendedPrice)
 					{
 						if (TwoStep)
 						{
@@ -3369,7 +3369,7 @@ namespace DorroTo.LineItemControl
 							DefaultPrice = m_oLineItemPricing.Display.DlrPrice;
 						}
 					}
-					else if (PriceCategory == LineItemPriceCategory.Extended)
+					else if (PriceCategory == LineItemPriceCategory.ExtendedPrice)
 					{
 						if (TwoStepUser)
 						{
@@ -3388,7 +3388,7 @@ namespace DorroTo.LineItemControl
 					{
 						DefaultPrice = m_oLineItemPricing.Display.MfrPrice;
 					}
-					else if (PriceCategory == LineItemPriceCategory.Extended)
+					else if (PriceCategory == LineItemPriceCategory.ExtendedPrice)
 					{
 						DefaultPrice = m_oLineItemPricing.Display.MfrExtdPrice;
 					}
@@ -3405,7 +3405,7 @@ namespace DorroTo.LineItemControl
 				// With customer-only display, the manufacturer rows and all list rows are hidden.
 				// The dealer row stays only for two-step users, because it then shows the two-step
 				// price, and only when the special order pricing is set.
-				if (PriceType == LineItemPriceType.Manufacturer || PriceCategory == LineItemPriceCategory.List)
+				if (PriceType == LineItemPriceType.Manufacturer || PriceCategory == LineItemPriceCategory.ListPrice)
 				{
 				    return LineItemPricingDisplayType.NotApplicable;
 				}
@@ -3431,17 +3431,17 @@ namespace DorroTo.LineItemControl
 			// Check to see if Tool Order is set
 			if (specialOrderBeforePricingSet && SharedResources.Settings.SpecialOrderBeforePricingSetDisplayTBD != SpecialOrderBeforePricingSetDisplayTBD.Off)
 			{
-				if (PriceCategory == LineItemPriceCategory.List)
-					return LineItemPricingDisplayType.Tbd;
+				if (PriceCategory == LineItemPriceCategory.ListPrice)
+					return LineItemPricingDisplayType.TBD;
 
 				if (TwoStep || TwoStepUser)
-					return LineItemPricingDisplayType.Tbd;
+					return LineItemPricingDisplayType.TBD;
 				
                 if (SharedResources.Settings.SpecialOrderBeforePricingSetDisplayTBD == SpecialOrderBeforePricingSetDisplayTBD.On)
-					return LineItemPricingDisplayType.Tbd;
+					return LineItemPricingDisplayType.TBD;
 				
                 if (SharedResources.Settings.SpecialOrderBeforePricingSetDisplayTBD == SpecialOrderBeforePricingSetDisplayTBD.ToolOrderOnly && PriceType != LineItemPriceType.Customer)
-					return LineItemPricingDisplayType.Tbd;
+					return LineItemPricingDisplayType.TBD;
 			}
 
 			// Check to see if we have automatically calculated data
@@ -3470,7 +3470,7 @@ namespace DorroTo.LineItemControl
                 }
 
                 // If we have reached here Tbd is the default
-				return LineItemPricingDisplayType.Tbd;
+				return LineItemPricingDisplayType.TBD;
 			}
 
 			// Another default to this
@@ -3502,7 +3502,7 @@ namespace DorroTo.LineItemControl
 						DefaultPrice = m_oLineItemPricing.Display.CtrPrice;
 					}
 				}
-				else if (PriceCategory == LineItemPriceCategory.Extended)
+				else if (PriceCategory == LineItemPriceCategory.ExtendedPrice)
 				{
 					if (TwoStep)
 					{
@@ -3513,7 +3513,7 @@ namespace DorroTo.LineItemControl
 						DefaultPrice = m_oLineItemPricing.Display.CtrExtdPrice;
 					}
 				}
-				else if (PriceCategory == LineItemPriceCategory.List)
+				else if (PriceCategory == LineItemPriceCategory.ListPrice)
 				{
 					// We don't want to show list pricing in a lim only at this point
                     if (SharedResources.Settings.AppObject.AppConfig != null && SharedResources.Settings.AppObject.AppConfig.ShowCustomerListPriceOnLineItemMaster)
@@ -3539,7 +3539,7 @@ namespace DorroTo.LineItemControl
 						DefaultPrice = m_oLineItemPricing.Display.DlrPrice;
 					}
 				}
-				else if (PriceCategory == LineItemPriceCategory.Extended)
+				else if (PriceCategory == LineItemPriceCategory.ExtendedPrice)
 				{
 					if (TwoStepUser)
 					{
@@ -3557,7 +3557,7 @@ namespace DorroTo.LineItemControl
 				{
 					DefaultPrice = m_oLineItemPricing.Display.MfrPrice;
 				}
-				else if (PriceCategory == LineItemPriceCategory.Extended)
+				else if (PriceCategory == LineItemPriceCategory.ExtendedPrice)
 				{
 					DefaultPrice = m_oLineItemPricing.Display.MfrExtdPrice;
 				}
@@ -3567,7 +3567,7 @@ namespace DorroTo.LineItemControl
             // Applies systemwide for online clients - overrided in PP's for each desktop client
 			if (SharedResources.Settings.OnlyDisplayCustomerPriceOnLIControl)
 			{
-				if (PriceType == LineItemPriceType.Manufacturer || PriceCategory == LineItemPriceCategory.List)
+				if (PriceType == LineItemPriceType.Manufacturer || PriceCategory == LineItemPriceCategory.ListPrice)
 				{
                     return LineItemPricingDisplayType.NotApplicable;
 				}
@@ -3590,17 +3590,17 @@ namespace DorroTo.LineItemControl
 			// Check to see if Tool Order is set
 			if (m_bSpecialOrderUnitBeforePricingSet && SharedResources.Settings.SpecialOrderBeforePricingSetDisplayTBD != SpecialOrderBeforePricingSetDisplayTBD.Off)
 			{
-				if (PriceCategory == LineItemPriceCategory.List)
-					return LineItemPricingDisplayType.Tbd;
+				if (PriceCategory == LineItemPriceCategory.ListPrice)
+					return LineItemPricingDisplayType.TBD;
 
 				if (TwoStep || TwoStepUser)
-					return LineItemPricingDisplayType.Tbd;
+					return LineItemPricingDisplayType.TBD;
 
 				if (SharedResources.Settings.SpecialOrderBeforePricingSetDisplayTBD == SpecialOrderBeforePricingSetDisplayTBD.On)
-					return LineItemPricingDisplayType.Tbd;
+					return LineItemPricingDisplayType.TBD;
 
 				if (SharedResources.Settings.SpecialOrderBeforePricingSetDisplayTBD == SpecialOrderBeforePricingSetDisplayTBD.ToolOrderOnly && PriceType != LineItemPriceType.Customer)
-					return LineItemPricingDisplayType.Tbd;
+					return LineItemPricingDisplayType.TBD;
 			}
 
 			// Check to see if we have tiered pricing set
@@ -3628,7 +3628,7 @@ namespace DorroTo.LineItemControl
                     return param.DisplayTypeToReturn;
                 }
 
-				return LineItemPricingDisplayType.Tbd;
+				return LineItemPricingDisplayType.TBD;
 			}
 
 			// Another default to this
@@ -3649,7 +3649,7 @@ namespace DorroTo.LineItemControl
 			{
 				strToReturn = "---";
 			}
-			else if (DisplayType == LineItemPricingDisplayType.Tbd)
+			else if (DisplayType == LineItemPricingDisplayType.TBD)
 			{
 				// An empty TbdPriceString falls back to "T.B.D.".
 				if (!String.IsNullOrEmpty(SharedResources.Settings.AppObject.AppConfig.TbdPriceString))
@@ -3687,7 +3687,7 @@ namespace DorroTo.LineItemControl
 			// The resize flag is set only when AllowLIMDrawingImportForSpecialOrder is on, so it
 			// simply mirrors that setting. The shared helper reports a blank drawing through its
 			// out parameter, and that result is copied into HasBlankImage on the next line.
-			BitmapImage ReturnImage = ZALDETIA.CommonLibrary.UI.ImageHelpers.CreateImage(oLIM, imageSize, hideDimensions, hideText, margin, LineStyle.BackColor, resizeImage, importModel, SharedResources.Settings.UseWireFrameForImage, out hasBlankImage);
+			BitmapImage ReturnImage = ZALDETIA.CommonLibrary.UI.ImageHelpers.CreateImage(oLIM, imageSize, hideDimensions, hideText, margin, LineStyle.BackColor, resizeImage, importModel, SharedResources.Settings.UseWireFrameForImage, out hasBlankImage, resizeImage);
 
 			HasBlankImage = hasBlankImage;
 

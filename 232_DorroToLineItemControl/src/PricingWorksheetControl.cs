@@ -463,7 +463,7 @@ namespace DorroTo.LineItemControl
             {
                 if (Convert.ToBoolean(comboBoxTaxExempt.SelectedIndex - 1) == true)
                 {
-                    oPriceChanges.CustomerIsTaxable = TaxExemptChanges.TaxExempt;
+                    oPriceChanges.CustomerIsTaxable = TaxExemptChanges.Exempt;
                 }
                 else
                 {
@@ -862,7 +862,7 @@ namespace DorroTo.LineItemControl
             // Markup mode is used when the quote has no markup type. It is also used for
             // StandardToConvert quotes, unless they use Discount and discount is allowed for
             // two-step quotes. All other quotes get discount and multiplier labels.
-            if (m_oQuote.MarkupType == MarkupTypes.Undefine ||
+            if (m_oQuote.MarkupType == MarkupTypes.NotSet ||
                 (m_oQuote.QuoteType == QuoteTypes.StandardToConvert &&
                  (m_oQuote.MarkupType != MarkupTypes.Discount || !ZALDETIA.CommonLibrary.Pricing.AllowDiscountTypeForTwoStepQuotes)))
             {

@@ -626,7 +626,7 @@ namespace DorroTo.LineItemControl
 
                         m_oPriceRowGrid.ColumnDefinitions.Add(dfn);
 
-                        StyleHelper.ApplyColumnDefStyle(LineItemInformation.SharedResources.Styles, dfn, LineItemDisplayColumns.ColumnSplitter, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
+                        StyleHelper.ApplyColumnDefStyle(LineItemInformation.SharedResources.Styles, dfn, LineItemDisplayColumns.Splitter, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
 
                         // Create the binding definition
                         bnd = new Binding();
@@ -662,18 +662,18 @@ namespace DorroTo.LineItemControl
 
             // Set the screen real estate each Grid uses
             int columnSpan = 6;
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.CustomerListPriceValue))
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.ListPrice))
             {
                 columnSpan += 2;
             }
             columnSpan -= 1;
             // A negative index means the pricing-button column has no place in the control grid.
             // The price grid then starts at the customer price column.
-            int columnIndex = GetGridDisplayIndexForColumn(LineItemDisplayColumns.PricingButton, LineItemDisplayGridTypes.ControlGrid);
+            int columnIndex = GetGridDisplayIndexForColumn(LineItemDisplayColumns.PricingButton, LineItemDisplayGridTypes.Main);
             if (columnIndex < 0)
             {
                 columnSpan -= 1;
-                columnIndex = GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerPriceValue, LineItemDisplayGridTypes.ControlGrid);
+                columnIndex = GetGridDisplayIndexForColumn(LineItemDisplayColumns.Price, LineItemDisplayGridTypes.Main);
             }
             // Set the Grid position & size in the display grid (pos 0) in column Index, using: rows (2/3)
             Grid.SetColumnSpan(m_oPriceRowGrid, columnSpan);
@@ -734,7 +734,7 @@ namespace DorroTo.LineItemControl
 
                         LineItemGrid.ColumnDefinitions.Add(dfn);
 
-                        StyleHelper.ApplyColumnDefStyle(LineItemInformation.SharedResources.Styles, dfn, LineItemDisplayColumns.ColumnSplitter, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
+                        StyleHelper.ApplyColumnDefStyle(LineItemInformation.SharedResources.Styles, dfn, LineItemDisplayColumns.Splitter, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
 
                         // Create the binding definition
                         bnd = new Binding();
@@ -808,10 +808,10 @@ namespace DorroTo.LineItemControl
             {
                 switch (LineItemInformation.SharedResources.Settings.LineItemControlView)
                 {
-                    case LineItemControlViews.FullView:
+                    case LineItemControlViews.Full:
                         RenderDataFull(clearExistingControls);
                         break;
-                    case LineItemControlViews.LiteView:
+                    case LineItemControlViews.Lite:
                         RenderDataLite(clearExistingControls);
                         break;
                     // Any view other than Full or Lite renders no cells. The dummy focus box below
@@ -863,13 +863,13 @@ namespace DorroTo.LineItemControl
             }
 
             //LineItemNumber is here because it's possible the user needs to delete the line so we show the LineItemNumber
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.ColumnNumber))
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.LineNumber))
             {
-                AddTextBlock(LineItemInformation.LineNumber, headerRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ColumnNumber), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ColumnNumber), LineItemDisplayColumns.ColumnNumber, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, false);
+                AddTextBlock(LineItemInformation.LineNumber, headerRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.LineNumber), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.LineNumber), LineItemDisplayColumns.LineNumber, clearExistingControls, LineItemDisplayGridTypes.Main, false);
             }
 
             // Cell 0,1
-            AddTextBlock(LineItemControlResources.Strings.ThisLineItemdoesnothaveavalidentryPleasedeletethelineandrecreate, errorRowIndex, 1, 1, GetVisibleColumnCount(), LineItemDisplayColumns.LineItemMessage, LineItemDisplayPriceTypes.None, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, false);
+            AddTextBlock(LineItemControlResources.Strings.ThisLineItemdoesnothaveavalidentryPleasedeletethelineandrecreate, errorRowIndex, 1, 1, GetVisibleColumnCount(), LineItemDisplayColumns.ErrorMessage, LineItemDisplayPriceTypes.None, clearExistingControls, LineItemDisplayGridTypes.Main, false);
         }
 
         /// <summary>
@@ -983,23 +983,23 @@ namespace DorroTo.LineItemControl
 
             //LineItemNumber is here because LI expander needs to be aligned with LI Number column
             //but it's possible the user needs to delete the line so we show the LineItemNumber
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.ColumnExpander) && !bIsExternalSource)
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.Expander) && !bIsExternalSource)
             {
                 // The expander sits on row 0 in the expander column. AddExpanderButtonForChildren
                 // decides whether a button or only an empty cell is shown.
-                AddExpanderButtonForChildren(String.Empty, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ColumnExpander), LineItemInformation.GetButtonInformation(LineItemDisplayColumns.ColumnExpander, ButtonTypes.Expander), clearExistingControls, LineItemDisplayGridTypes.ControlGrid);
+                AddExpanderButtonForChildren(String.Empty, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Expander), LineItemInformation.GetButtonInformation(LineItemDisplayColumns.Expander, ButtonTypes.Expander), clearExistingControls, LineItemDisplayGridTypes.Main);
             }
             // Cell 0,0
             //LineItemNumber is here because it's possible the user needs to delete the line so we show the LineItemNumber
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.ColumnNumber) && !bIsExternalSource)
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.LineNumber) && !bIsExternalSource)
             {
-                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.ColumnNumber))
+                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.LineNumber))
                 {
-                    AddEditBlock(LineItemInformation.LineNumber, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ColumnNumber), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ColumnNumber), LineItemDisplayColumns.ColumnNumber, clearExistingControls, LineItemDisplayGridTypes.ControlGrid);
+                    AddEditBlock(LineItemInformation.LineNumber, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.LineNumber), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.LineNumber), LineItemDisplayColumns.LineNumber, clearExistingControls, LineItemDisplayGridTypes.Main);
                 }
                 else
                 {
-                    AddTextBlock(LineItemInformation.LineNumber, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ColumnNumber), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ColumnNumber), 1, LineItemDisplayColumns.ColumnNumber, LineItemDisplayPriceTypes.None, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, LineItemInformation.LineNumberAlignment, false, 0, AdditionalDisplayRows.None);
+                    AddTextBlock(LineItemInformation.LineNumber, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.LineNumber), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.LineNumber), 1, LineItemDisplayColumns.LineNumber, LineItemDisplayPriceTypes.None, clearExistingControls, LineItemDisplayGridTypes.Main, LineItemInformation.LineNumberAlignment, false, 0, AdditionalDisplayRows.None);
                 }
             }
 
@@ -1008,11 +1008,11 @@ namespace DorroTo.LineItemControl
             {
                 if (LineItemInformation.AllowEdit(LineItemDisplayColumns.Quantity))
                 {
-                    AddEditBlock(LineItemInformation.Quantity.ToString(), LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Quantity), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Quantity), LineItemDisplayColumns.Quantity, clearExistingControls, LineItemDisplayGridTypes.ControlGrid);
+                    AddEditBlock(LineItemInformation.Quantity.ToString(), LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Quantity), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Quantity), LineItemDisplayColumns.Quantity, clearExistingControls, LineItemDisplayGridTypes.Main);
                 }
                 else
                 {
-                    AddTextBlock(LineItemInformation.Quantity.ToString(), LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Quantity), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Quantity), LineItemDisplayColumns.Quantity, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, false);
+                    AddTextBlock(LineItemInformation.Quantity.ToString(), LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Quantity), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Quantity), LineItemDisplayColumns.Quantity, clearExistingControls, LineItemDisplayGridTypes.Main, false);
                 }
             }
 
@@ -1022,33 +1022,33 @@ namespace DorroTo.LineItemControl
             {
                 if (LineItemInformation.AllowEdit(LineItemDisplayColumns.LeadTime))
                 {
-                    AddEditBlock(LineItemInformation.LeadTime, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.LeadTime), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.LeadTime), LineItemDisplayColumns.LeadTime, clearExistingControls, LineItemDisplayGridTypes.ControlGrid);
+                    AddEditBlock(LineItemInformation.LeadTime, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.LeadTime), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.LeadTime), LineItemDisplayColumns.LeadTime, clearExistingControls, LineItemDisplayGridTypes.Main);
                 }
                 else
                 {
-                    AddTextBlock(LineItemInformation.LeadTime, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.LeadTime), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.LeadTime), LineItemDisplayColumns.LeadTime, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, false);
+                    AddTextBlock(LineItemInformation.LeadTime, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.LeadTime), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.LeadTime), LineItemDisplayColumns.LeadTime, clearExistingControls, LineItemDisplayGridTypes.Main, false);
                 }
             }
 
             //Cell 1,3
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.PerUnitDiscount))
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.PKNumber))
             {
-                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.PerUnitDiscount))
+                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.PKNumber))
                 {
                     // The per-unit discount cell shows PKVersion. It is not hidden for external
                     // lines.
-                    AddEditBlock(LineItemInformation.PKVersion, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.PerUnitDiscount), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.PerUnitDiscount), LineItemDisplayColumns.PerUnitDiscount, clearExistingControls, LineItemDisplayGridTypes.ControlGrid);
+                    AddEditBlock(LineItemInformation.PKVersion, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.PKNumber), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.PKNumber), LineItemDisplayColumns.PKNumber, clearExistingControls, LineItemDisplayGridTypes.Main);
                 }
                 else
                 {
-                    AddTextBlock(LineItemInformation.PKVersion, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.PerUnitDiscount), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.PerUnitDiscount), LineItemDisplayColumns.PerUnitDiscount, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, false);
+                    AddTextBlock(LineItemInformation.PKVersion, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.PKNumber), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.PKNumber), LineItemDisplayColumns.PKNumber, clearExistingControls, LineItemDisplayGridTypes.Main, false);
                 }
             }
 
             // Cell 0,4
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.LineItemImage))
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.Image))
             {
-                CreateImageRecord(LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.LineItemImage), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.LineItemImage), clearExistingControls);
+                CreateImageRecord(LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Image), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Image), clearExistingControls);
             }
             
             // Cell 0,5
@@ -1056,35 +1056,35 @@ namespace DorroTo.LineItemControl
             {
                 if (LineItemInformation.AllowEdit(LineItemDisplayColumns.Description))
                 {
-                    AddEditBlock(LineItemInformation.Description, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Description), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Description), LineItemDisplayColumns.Description, clearExistingControls, LineItemDisplayGridTypes.ControlGrid);
+                    AddEditBlock(LineItemInformation.Description, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Description), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Description), LineItemDisplayColumns.Description, clearExistingControls, LineItemDisplayGridTypes.Main);
                 }
                 else if (LineItemInformation.SharedResources.Settings.AppObject.AppConfig.ShowLineItemLongDescriptionAsToolTip)
                 {
-                    AddTextBlock(LineItemInformation.Description, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Description), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Description), 1, LineItemDisplayColumns.Description, LineItemDisplayPriceTypes.None, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, WPFTextAlignment.Left, false, LineItemInformation.LongDescription);
+                    AddTextBlock(LineItemInformation.Description, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Description), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Description), 1, LineItemDisplayColumns.Description, LineItemDisplayPriceTypes.None, clearExistingControls, LineItemDisplayGridTypes.Main, WPFTextAlignment.Left, false, LineItemInformation.LongDescription);
                 }
                 else
                 {
-                    AddTextBlock(LineItemInformation.Description, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Description), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Description), LineItemDisplayColumns.Description, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, false);                        
+                    AddTextBlock(LineItemInformation.Description, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Description), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Description), LineItemDisplayColumns.Description, clearExistingControls, LineItemDisplayGridTypes.Main, false);                        
                 }                    
             }
 
             // Cell 0,6
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.Comment))
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.CommentRoom))
             {
-                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.Comment))
+                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.CommentRoom))
                 {
-                    AddEditBlock(LineItemInformation.Comment, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Comment), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Comment), LineItemDisplayColumns.Comment, clearExistingControls, LineItemDisplayGridTypes.ControlGrid);
+                    AddEditBlock(LineItemInformation.Comment, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CommentRoom), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CommentRoom), LineItemDisplayColumns.CommentRoom, clearExistingControls, LineItemDisplayGridTypes.Main);
                 }
                 else
                 {
-                    AddTextBlock(LineItemInformation.Comment, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Comment), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Comment), LineItemDisplayColumns.Comment, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, false);
+                    AddTextBlock(LineItemInformation.Comment, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CommentRoom), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CommentRoom), LineItemDisplayColumns.CommentRoom, clearExistingControls, LineItemDisplayGridTypes.Main, false);
                 }
             }
 
             // Cell 0,7
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.Issued))
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.Reject))
             {
-                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.Issued))
+                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.Reject))
                 {
                     // The Issued checkbox shows on a master, or on a child line only when its
                     // master has exactly one visible child line. Otherwise the cell is left out.
@@ -1092,7 +1092,7 @@ namespace DorroTo.LineItemControl
                     {
                         // The checkbox is bound to the Rejected value, and its edits are saved as
                         // LineItemEditType.Rejected.
-                        AddCheckBox(LineItemInformation.Rejected, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Issued), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Issued), LineItemDisplayColumns.Issued, LineItemDisplayPriceTypes.None, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, false);
+                        AddCheckBox(LineItemInformation.Rejected, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Reject), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Reject), LineItemDisplayColumns.Reject, LineItemDisplayPriceTypes.None, clearExistingControls, LineItemDisplayGridTypes.Main, false);
                     }
                 }
                 else
@@ -1101,20 +1101,20 @@ namespace DorroTo.LineItemControl
                     {
                         // Same checkbox, but disabled (readOnly = true) when the column is not
                         // editable.
-                        AddCheckBox(LineItemInformation.Rejected, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Issued), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Issued), LineItemDisplayColumns.Issued, LineItemDisplayPriceTypes.None, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, true);
+                        AddCheckBox(LineItemInformation.Rejected, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Reject), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Reject), LineItemDisplayColumns.Reject, LineItemDisplayPriceTypes.None, clearExistingControls, LineItemDisplayGridTypes.Main, true);
                     }
                 }
             }
 
             // Cell 0,8
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.CrossReference))
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.SKUIdentifier))
             {
-                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.CrossReference))
+                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.SKUIdentifier))
                 {
                     if (LineItemInformation.IsLineItemMaster || (LineItemInformation.LineItemMaster.ChildLineVisibleCount == 1))
                     {
                         // The editable cross-reference cell shows SKUIdentifier.
-                        AddEditBlock(LineItemInformation.SKUIdentifier, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CrossReference), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CrossReference), LineItemDisplayColumns.CrossReference, clearExistingControls, LineItemDisplayGridTypes.ControlGrid);
+                        AddEditBlock(LineItemInformation.SKUIdentifier, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.SKUIdentifier), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.SKUIdentifier), LineItemDisplayColumns.SKUIdentifier, clearExistingControls, LineItemDisplayGridTypes.Main);
                     }
                 }
                 else
@@ -1122,7 +1122,7 @@ namespace DorroTo.LineItemControl
                     if( LineItemInformation.IsLineItemMaster || (LineItemInformation.LineItemMaster.ChildLineVisibleCount == 1))
                     {
                         // The read-only cross-reference cell passes Comment.
-                        AddTextBlock(LineItemInformation.Comment, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CrossReference), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CrossReference), LineItemDisplayColumns.CrossReference, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, false);
+                        AddTextBlock(LineItemInformation.Comment, LineItemLineNumberLIMasterIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.SKUIdentifier), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.SKUIdentifier), LineItemDisplayColumns.SKUIdentifier, clearExistingControls, LineItemDisplayGridTypes.Main, false);
                     }
 
                 }
@@ -1157,10 +1157,10 @@ namespace DorroTo.LineItemControl
 
                 // With a visible brand column the brand icons take column 2 and the extra icons
                 // move to column 3. Without it the extra icons use column 2.
-                if (LineItemInformation.SharedResources.HeaderControl.ColumnList.ContainsKey(LineItemDisplayColumns.LineItemBrand) && LineItemInformation.SharedResources.HeaderControl.ColumnList[LineItemDisplayColumns.LineItemBrand].Visible == true)
+                if (LineItemInformation.SharedResources.HeaderControl.ColumnList.ContainsKey(LineItemDisplayColumns.BrandIcon) && LineItemInformation.SharedResources.HeaderControl.ColumnList[LineItemDisplayColumns.BrandIcon].Visible == true)
                 {
                     pvColumnForIconOne = 2;
-                    lineItemIconInfo.Add(new LineItemDisplayIconInfo(LineItemLineNumberLIMasterIndex, pvColumnForIconOne, LineItemDisplayColumns.LineItemBrand));
+                    lineItemIconInfo.Add(new LineItemDisplayIconInfo(LineItemLineNumberLIMasterIndex, pvColumnForIconOne, LineItemDisplayColumns.BrandIcon));
                     pvColumnForIconOne = 3;
                 }
                 else
@@ -1168,7 +1168,7 @@ namespace DorroTo.LineItemControl
                     pvColumnForIconOne = 2;  //same as above, just a way to visually show the variance in Brand Icon presence
                 }
 
-                lineItemIconInfo.Add(new LineItemDisplayIconInfo(optionalRowForThreeRowPricing, pvColumnForIconOne, LineItemDisplayColumns.LineItemIcons));
+                lineItemIconInfo.Add(new LineItemDisplayIconInfo(optionalRowForThreeRowPricing, pvColumnForIconOne, LineItemDisplayColumns.ExtraIcons));
                 // false means this is not the popup, so borders are placed in the grid.
                 AddIcons(lineItemIconInfo, false);
             }
@@ -1176,7 +1176,7 @@ namespace DorroTo.LineItemControl
             {
                 // Without publish versions one icon border starts at column 1 on row 1, across
                 // GetColumnSpanForIcons columns.
-                AddIcons(optionalRowForThreeRowPricing, 1, GetColumnSpanForIcons(), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.LineItemIcons), clearExistingControls, false);
+                AddIcons(optionalRowForThreeRowPricing, 1, GetColumnSpanForIcons(), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ExtraIcons), clearExistingControls, false);
             }
             
             // Row 4
@@ -1201,15 +1201,15 @@ namespace DorroTo.LineItemControl
                     // 1.
                     if (m_oCustomLineItemControl.ShowExpanderButton)
                     {
-                        AddExpanderButtonForCustomControl(String.Empty, optionalRowForLineItemControl, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ColumnExpanderCustomLineItemControl), LineItemInformation.GetButtonInformation(LineItemDisplayColumns.ColumnExpanderCustomLineItemControl, ButtonTypes.CustomControlExpander), clearExistingControls, LineItemDisplayGridTypes.ControlGrid);                            
+                        AddExpanderButtonForCustomControl(String.Empty, optionalRowForLineItemControl, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomControlExpander), LineItemInformation.GetButtonInformation(LineItemDisplayColumns.CustomControlExpander, ButtonTypes.CustomControlExpander), clearExistingControls, LineItemDisplayGridTypes.Main);                            
                     }
                     
                     bool bFoundExisting;
-                    oCustomControlBorder = FindOrCreateBorder(LineItemDisplayColumns.CustomLineItemControl, LineItemDisplayPriceTypes.None, ButtonTypes.None, clearExistingControls, out bFoundExisting, LineItemDisplayGridTypes.ControlGrid);
+                    oCustomControlBorder = FindOrCreateBorder(LineItemDisplayColumns.LineItemControl, LineItemDisplayPriceTypes.None, ButtonTypes.None, clearExistingControls, out bFoundExisting, LineItemDisplayGridTypes.Main);
                     if (!bFoundExisting)
                     {
                         oCustomControlBorder.Child = (UIElement)m_oCustomLineItemControl;
-                        int index = GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomLineItemControl);
+                        int index = GetGridDisplayIndexForColumn(LineItemDisplayColumns.LineItemControl);
                         Grid.SetColumn(oCustomControlBorder, index);
                         // Spans from its start column to the last column of LineItemGrid.
                         Grid.SetColumnSpan(oCustomControlBorder, GetMaximumColumnSpanFrom(index));
@@ -1223,7 +1223,7 @@ namespace DorroTo.LineItemControl
                 if (oCustomControlBorder == null)
                 {
                     bool bFoundExisting;
-                    oCustomControlBorder = FindOrCreateBorder(LineItemDisplayColumns.CustomLineItemControl, LineItemDisplayPriceTypes.None, ButtonTypes.None, clearExistingControls, out bFoundExisting, LineItemDisplayGridTypes.ControlGrid);
+                    oCustomControlBorder = FindOrCreateBorder(LineItemDisplayColumns.LineItemControl, LineItemDisplayPriceTypes.None, ButtonTypes.None, clearExistingControls, out bFoundExisting, LineItemDisplayGridTypes.Main);
                     if (!bFoundExisting)
                     {
                         oCustomControlBorder = null;
@@ -1360,13 +1360,13 @@ namespace DorroTo.LineItemControl
                                 LineItem = null,
                                 LineItemMaster = null,
                                 PricingDisplayLocation = PricingDisplayLocations.LineItemControl,
-                                PricingDisplayType = PricingDisplayTypes.CustomerListUnitPrice
+                                PricingDisplayType = PricingDisplayTypes.CustomerListPrice
                             };
                             // Each displayed price first goes through OverridePricingDisplay. When
                             // it returns true, OveriddenPriceToDisplay replaces the intended text.
                             Boolean overridePricingDisplay = LineItemInformation.SharedResources.Settings.ProgrammingPoints.OverridePricingDisplay(priceDisplayParams);
 
-                            AddTextBlock((!overridePricingDisplay) ? LineItemInformation.CustomerList : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerPriceValue, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerPriceValue), 1, LineItemDisplayColumns.CustomerPriceValue, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType, WPFTextAlignment.Left, false, row, AdditionalDisplayRows.PromotionalRow1);
+                            AddTextBlock((!overridePricingDisplay) ? LineItemInformation.CustomerList : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Price, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Price), 1, LineItemDisplayColumns.Price, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType, WPFTextAlignment.Left, false, row, AdditionalDisplayRows.PromotionalRow1);
 
                             priceDisplayParams.PricingDisplayType = PricingDisplayTypes.CustomerPurchaseExtendedPrice;
                             // The extended list is formatted with "c" in the current culture, so
@@ -1374,7 +1374,7 @@ namespace DorroTo.LineItemControl
                             priceDisplayParams.IntendedPriceToDisplay = dbExtCLP.ToString("c");
                             overridePricingDisplay = LineItemInformation.SharedResources.Settings.ProgrammingPoints.OverridePricingDisplay(priceDisplayParams);
 
-                            AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerExtendedValue, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerExtendedValue), 1, LineItemDisplayColumns.CustomerExtendedValue, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType, WPFTextAlignment.Left, false, row, AdditionalDisplayRows.PromotionalRow1);
+                            AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ExtendedPrice, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ExtendedPrice), 1, LineItemDisplayColumns.ExtendedPrice, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType, WPFTextAlignment.Left, false, row, AdditionalDisplayRows.PromotionalRow1);
                             clpRow++;
 
                             #endregion
@@ -1388,12 +1388,12 @@ namespace DorroTo.LineItemControl
                         LineItem = null,
                         LineItemMaster = null,
                         PricingDisplayLocation = PricingDisplayLocations.LineItemControl,
-                        PricingDisplayType = PricingDisplayTypes.CustomerPurchaseUnitPrice
+                        PricingDisplayType = PricingDisplayTypes.CustomerPrice
                     };
                     Boolean overrideCustomerPriceDisplay = LineItemInformation.SharedResources.Settings.ProgrammingPoints.OverridePricingDisplay(customerPriceDisplayParams);
 
                    
-                    AddTextBlock((!overrideCustomerPriceDisplay) ? customerPriceDisplayParams.IntendedPriceToDisplay : customerPriceDisplayParams.OveriddenPriceToDisplay, clpRow, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerPriceValue, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerPriceValue), 1, LineItemDisplayColumns.CustomerPriceValue, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType, WPFTextAlignment.Left, false, clpRow, AdditionalDisplayRows.PromotionalRow2);
+                    AddTextBlock((!overrideCustomerPriceDisplay) ? customerPriceDisplayParams.IntendedPriceToDisplay : customerPriceDisplayParams.OveriddenPriceToDisplay, clpRow, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Price, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Price), 1, LineItemDisplayColumns.Price, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType, WPFTextAlignment.Left, false, clpRow, AdditionalDisplayRows.PromotionalRow2);
 
                     if (gridType == LineItemDisplayGridTypes.Price)
                     {
@@ -1403,7 +1403,7 @@ namespace DorroTo.LineItemControl
                             {
                                 // Currently we add the following information when there is a single Tiered Promotion with a Fixed $.  In the future we may add additional
                                 // promotions, but this would not become known until the customer promotions were re-engineered to apply to mutiple lines.
-                                Boolean validData = (oPromotions.Count == 1) && (oPromotions[0].IsTieredPromotion && (oPromotions[0].TieredDiscountType == ZALDETIA.CommonLibrary.CustomerPriceItem.TieredDiscountTypes.ByFixedAmount));
+                                Boolean validData = (oPromotions.Count == 1) && (oPromotions[0].IsTieredPromotion && (oPromotions[0].TieredDiscountType == ZALDETIA.CommonLibrary.CustomerPriceItem.TieredDiscountTypes.Amount));
                                 if (validData)
                                 {
                                     // A zero tiered value still shows on a master line.
@@ -1423,7 +1423,7 @@ namespace DorroTo.LineItemControl
                                             string s = LineItemInformation.SharedResources.Settings.AppObject.AppConfig.AdditionalUnitPromotionalText(units);
                                             // Shown one row under the purchase price, in the same
                                             // column.
-                                            AddTextBlock(s, clpRow + 1, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerPriceValue, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerPriceValue), 1, LineItemDisplayColumns.CustomerPriceValue, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType, WPFTextAlignment.Left, false, clpRow + 1, AdditionalDisplayRows.PromotionalRow2);
+                                            AddTextBlock(s, clpRow + 1, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Price, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Price), 1, LineItemDisplayColumns.Price, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType, WPFTextAlignment.Left, false, clpRow + 1, AdditionalDisplayRows.PromotionalRow2);
                                         }
                                     }
                                 }
@@ -1438,15 +1438,15 @@ namespace DorroTo.LineItemControl
                     overrideCustomerPriceDisplay = LineItemInformation.SharedResources.Settings.ProgrammingPoints.OverridePricingDisplay(customerPriceDisplayParams);
 
                     
-                    AddTextBlock((!overrideCustomerPriceDisplay) ? customerPriceDisplayParams.IntendedPriceToDisplay : customerPriceDisplayParams.OveriddenPriceToDisplay, clpRow, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerExtendedValue, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerExtendedValue), 1, LineItemDisplayColumns.CustomerExtendedValue, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType, WPFTextAlignment.Left, false, clpRow, AdditionalDisplayRows.PromotionalRow3);
+                    AddTextBlock((!overrideCustomerPriceDisplay) ? customerPriceDisplayParams.IntendedPriceToDisplay : customerPriceDisplayParams.OveriddenPriceToDisplay, clpRow, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ExtendedPrice, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ExtendedPrice), 1, LineItemDisplayColumns.ExtendedPrice, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType, WPFTextAlignment.Left, false, clpRow, AdditionalDisplayRows.PromotionalRow3);
 
                     //Describe the promotions used
                     if (oPromotions.Count > 0)
                     {
-                        int iRowSpan = GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerPromotionDetails);
+                        int iRowSpan = GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Promotion);
                         CustomerPromotionsInfoParam param = new CustomerPromotionsInfoParam();
                         param.CustomerListPriceExt = dbExtCLP;
-                        param.CalcListPrice = LineItemInformation.GetCalculatedPriceInformationForLineItem(LineItemPriceType.Customer, LineItemPriceCategory.Unit);
+                        param.CalcListPrice = LineItemInformation.GetCalculatedPriceInformationForLineItem(LineItemPriceType.Customer, LineItemPriceCategory.Price);
                         param.CustomerPriceExt = LineItemInformation.CustomerExtended;
                         param.Promotions = oPromotions;
                         param.Quantity = Convert.ToDouble(LineItemInformation.Quantity);
@@ -1460,7 +1460,7 @@ namespace DorroTo.LineItemControl
                         }
                         // Placed on row 0 of the control grid in its own column, spanning the rows
                         // given by GetGridDisplayRowSpanForColumn.
-                        AddTextBlock(strDescription, 0, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerPromotionDetails), iRowSpan, 1, LineItemDisplayColumns.CustomerPromotionDetails, LineItemDisplayPriceTypes.None, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, WPFTextAlignment.Left, false, 0, AdditionalDisplayRows.None);
+                        AddTextBlock(strDescription, 0, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Promotion), iRowSpan, 1, LineItemDisplayColumns.Promotion, LineItemDisplayPriceTypes.None, clearExistingControls, LineItemDisplayGridTypes.Main, WPFTextAlignment.Left, false, 0, AdditionalDisplayRows.None);
                     }
                     #endregion
                 }
@@ -1472,7 +1472,7 @@ namespace DorroTo.LineItemControl
                         LineItem = null,
                         LineItemMaster = null,
                         PricingDisplayLocation = PricingDisplayLocations.LineItemControl,
-                        PricingDisplayType = PricingDisplayTypes.CustomerPurchaseUnitPrice
+                        PricingDisplayType = PricingDisplayTypes.CustomerPrice
                     };
                     Boolean overridePricingDisplay = LineItemInformation.SharedResources.Settings.ProgrammingPoints.OverridePricingDisplay(priceDisplayParams);
 
@@ -1495,16 +1495,16 @@ namespace DorroTo.LineItemControl
                         }
                     }
                        
-                    if (LineItemInformation.AllowEdit(LineItemDisplayColumns.CustomerPriceValue, LineItemDisplayPriceTypes.Customer))
+                    if (LineItemInformation.AllowEdit(LineItemDisplayColumns.Price, LineItemDisplayPriceTypes.Customer))
                     {
-                        AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerPriceValue, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerPriceValue), LineItemDisplayColumns.CustomerPriceValue, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType);
+                        AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Price, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Price), LineItemDisplayColumns.Price, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType);
                     }
                     else
                     {
-                        AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerPriceValue, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerPriceValue), LineItemDisplayColumns.CustomerPriceValue, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType, false);
+                        AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Price, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Price), LineItemDisplayColumns.Price, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType, false);
                     }
 
-                    priceDisplayParams.PricingDisplayType = PricingDisplayTypes.CustomerListUnitPrice;
+                    priceDisplayParams.PricingDisplayType = PricingDisplayTypes.CustomerListPrice;
                     priceDisplayParams.IntendedPriceToDisplay = LineItemInformation.CustomerList;
                     overridePricingDisplay = LineItemInformation.SharedResources.Settings.ProgrammingPoints.OverridePricingDisplay(priceDisplayParams);
                     
@@ -1512,13 +1512,13 @@ namespace DorroTo.LineItemControl
                     // config asks for it.
                     if (LineItemInformation.ListPriceIsVisible() || (LineItemInformation.IsLineItemMaster && LineItemInformation.SharedResources.Settings.AppObject.AppConfig.ShowCustomerListPriceOnLineItemMaster))
                     {
-                        if (LineItemInformation.AllowEdit(LineItemDisplayColumns.CustomerListPriceValue, LineItemDisplayPriceTypes.Customer))
+                        if (LineItemInformation.AllowEdit(LineItemDisplayColumns.ListPrice, LineItemDisplayPriceTypes.Customer))
                         {
-                            AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerListPriceValue, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerListPriceValue), LineItemDisplayColumns.CustomerListPriceValue, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType);
+                            AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ListPrice, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ListPrice), LineItemDisplayColumns.ListPrice, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType);
                         }
                         else
                         {
-                            AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerListPriceValue, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerListPriceValue), LineItemDisplayColumns.CustomerListPriceValue, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType, false);
+                            AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ListPrice, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ListPrice), LineItemDisplayColumns.ListPrice, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType, false);
                         }
                     }
 
@@ -1526,13 +1526,13 @@ namespace DorroTo.LineItemControl
                     priceDisplayParams.IntendedPriceToDisplay = LineItemInformation.CustomerExtended;
                     overridePricingDisplay = LineItemInformation.SharedResources.Settings.ProgrammingPoints.OverridePricingDisplay(priceDisplayParams);
                     
-                    if (LineItemInformation.AllowEdit(LineItemDisplayColumns.CustomerExtendedValue, LineItemDisplayPriceTypes.Customer))
+                    if (LineItemInformation.AllowEdit(LineItemDisplayColumns.ExtendedPrice, LineItemDisplayPriceTypes.Customer))
                     {
-                        AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerExtendedValue, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerExtendedValue), LineItemDisplayColumns.CustomerExtendedValue, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType);
+                        AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ExtendedPrice, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ExtendedPrice), LineItemDisplayColumns.ExtendedPrice, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType);
                     }
                     else
                     {
-                        AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerExtendedValue, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerExtendedValue), LineItemDisplayColumns.CustomerExtendedValue, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType, false);
+                        AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ExtendedPrice, gridType), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ExtendedPrice), LineItemDisplayColumns.ExtendedPrice, LineItemDisplayPriceTypes.Customer, clearExistingControls, gridType, false);
                     }
                 }
             } 
@@ -1566,34 +1566,34 @@ namespace DorroTo.LineItemControl
                     LineItem = null,
                     LineItemMaster = null,
                     PricingDisplayLocation = PricingDisplayLocations.LineItemControl,
-                    PricingDisplayType = PricingDisplayTypes.DealerCostUnitPrice
+                    PricingDisplayType = PricingDisplayTypes.DealerPrice
                 };
                 Boolean overridePricingDisplay = LineItemInformation.SharedResources.Settings.ProgrammingPoints.OverridePricingDisplay(priceDisplayParams);
                 
                 // Dealer values share the customer column types and differ only by price type.
                 // FindOrCreateBorder tells them apart through CellInformationPrices.PriceType.
-                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.CustomerPriceValue, LineItemDisplayPriceTypes.Dealer))
+                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.Price, LineItemDisplayPriceTypes.Dealer))
                 {
-                    AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerPriceValue), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerPriceValue), LineItemDisplayColumns.CustomerPriceValue, LineItemDisplayPriceTypes.Dealer, clearExistingControls, LineItemDisplayGridTypes.Price);
+                    AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Price), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Price), LineItemDisplayColumns.Price, LineItemDisplayPriceTypes.Dealer, clearExistingControls, LineItemDisplayGridTypes.Price);
                 }
                 else
                 {
-                    AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerPriceValue), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerPriceValue), LineItemDisplayColumns.CustomerPriceValue, LineItemDisplayPriceTypes.Dealer, clearExistingControls, LineItemDisplayGridTypes.Price, false);
+                    AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Price), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Price), LineItemDisplayColumns.Price, LineItemDisplayPriceTypes.Dealer, clearExistingControls, LineItemDisplayGridTypes.Price, false);
                 }
 
-                priceDisplayParams.PricingDisplayType = PricingDisplayTypes.DealerListUnitPrice;
+                priceDisplayParams.PricingDisplayType = PricingDisplayTypes.DealerListPrice;
                 priceDisplayParams.IntendedPriceToDisplay = LineItemInformation.DealerList;
                 overridePricingDisplay = LineItemInformation.SharedResources.Settings.ProgrammingPoints.OverridePricingDisplay(priceDisplayParams);
                 
                 if ( LineItemInformation.ListPriceIsVisible())
                 {
-                    if (LineItemInformation.AllowEdit(LineItemDisplayColumns.CustomerListPriceValue, LineItemDisplayPriceTypes.Dealer))
+                    if (LineItemInformation.AllowEdit(LineItemDisplayColumns.ListPrice, LineItemDisplayPriceTypes.Dealer))
                     {
-                        AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerListPriceValue), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerListPriceValue), LineItemDisplayColumns.CustomerListPriceValue, LineItemDisplayPriceTypes.Dealer, clearExistingControls, LineItemDisplayGridTypes.Price);
+                        AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ListPrice), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ListPrice), LineItemDisplayColumns.ListPrice, LineItemDisplayPriceTypes.Dealer, clearExistingControls, LineItemDisplayGridTypes.Price);
                     }
                     else
                     {
-                        AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerListPriceValue), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerListPriceValue), LineItemDisplayColumns.CustomerListPriceValue, LineItemDisplayPriceTypes.Dealer, clearExistingControls, LineItemDisplayGridTypes.Price, false);
+                        AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ListPrice), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ListPrice), LineItemDisplayColumns.ListPrice, LineItemDisplayPriceTypes.Dealer, clearExistingControls, LineItemDisplayGridTypes.Price, false);
                     }
                 }
 
@@ -1601,13 +1601,13 @@ namespace DorroTo.LineItemControl
                 priceDisplayParams.IntendedPriceToDisplay = LineItemInformation.DealerExtended;
                 overridePricingDisplay = LineItemInformation.SharedResources.Settings.ProgrammingPoints.OverridePricingDisplay(priceDisplayParams);
                 
-                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.CustomerExtendedValue, LineItemDisplayPriceTypes.Dealer))
+                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.ExtendedPrice, LineItemDisplayPriceTypes.Dealer))
                 {
-                    AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerExtendedValue), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerExtendedValue), LineItemDisplayColumns.CustomerExtendedValue, LineItemDisplayPriceTypes.Dealer, clearExistingControls, LineItemDisplayGridTypes.Price);
+                    AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ExtendedPrice), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ExtendedPrice), LineItemDisplayColumns.ExtendedPrice, LineItemDisplayPriceTypes.Dealer, clearExistingControls, LineItemDisplayGridTypes.Price);
                 }
                 else
                 {
-                    AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerExtendedValue), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerExtendedValue), LineItemDisplayColumns.CustomerExtendedValue, LineItemDisplayPriceTypes.Dealer, clearExistingControls, LineItemDisplayGridTypes.Price, false);
+                    AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ExtendedPrice), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ExtendedPrice), LineItemDisplayColumns.ExtendedPrice, LineItemDisplayPriceTypes.Dealer, clearExistingControls, LineItemDisplayGridTypes.Price, false);
                 }
             }
         }
@@ -1629,7 +1629,7 @@ namespace DorroTo.LineItemControl
                     LineItem = null,
                     LineItemMaster = null,
                     PricingDisplayLocation = PricingDisplayLocations.LineItemControl,
-                    PricingDisplayType = PricingDisplayTypes.ManufacturerCostUnitPrice
+                    PricingDisplayType = PricingDisplayTypes.ManufacturerPrice
                 };
                 Boolean overridePricingDisplay = LineItemInformation.SharedResources.Settings.ProgrammingPoints.OverridePricingDisplay(priceDisplayParams);
 
@@ -1645,28 +1645,28 @@ namespace DorroTo.LineItemControl
                     }
                 }
 
-                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.CustomerPriceValue, LineItemDisplayPriceTypes.Manufacturer))
+                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.Price, LineItemDisplayPriceTypes.Manufacturer))
                 {
-                    AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerPriceValue), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerPriceValue), LineItemDisplayColumns.CustomerPriceValue, LineItemDisplayPriceTypes.Manufacturer, clearExistingControls, LineItemDisplayGridTypes.Price);
+                    AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Price), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Price), LineItemDisplayColumns.Price, LineItemDisplayPriceTypes.Manufacturer, clearExistingControls, LineItemDisplayGridTypes.Price);
                 }
                 else
                 {
-                    AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerPriceValue), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerPriceValue), LineItemDisplayColumns.CustomerPriceValue, LineItemDisplayPriceTypes.Manufacturer, clearExistingControls, LineItemDisplayGridTypes.Price, false);
+                    AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Price), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Price), LineItemDisplayColumns.Price, LineItemDisplayPriceTypes.Manufacturer, clearExistingControls, LineItemDisplayGridTypes.Price, false);
                 }
 
-                priceDisplayParams.PricingDisplayType = PricingDisplayTypes.ManufacturerListUnitPrice;
+                priceDisplayParams.PricingDisplayType = PricingDisplayTypes.ManufacturerListPrice;
                 priceDisplayParams.IntendedPriceToDisplay = LineItemInformation.ManufacturerList;
                 overridePricingDisplay = LineItemInformation.SharedResources.Settings.ProgrammingPoints.OverridePricingDisplay(priceDisplayParams);
                 
                 if (LineItemInformation.ListPriceIsVisible())
                 {
-                    if (LineItemInformation.AllowEdit(LineItemDisplayColumns.CustomerListPriceValue, LineItemDisplayPriceTypes.Manufacturer))
+                    if (LineItemInformation.AllowEdit(LineItemDisplayColumns.ListPrice, LineItemDisplayPriceTypes.Manufacturer))
                     {
-                        AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerListPriceValue), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerListPriceValue), LineItemDisplayColumns.CustomerListPriceValue, LineItemDisplayPriceTypes.Manufacturer, clearExistingControls, LineItemDisplayGridTypes.Price);
+                        AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ListPrice), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ListPrice), LineItemDisplayColumns.ListPrice, LineItemDisplayPriceTypes.Manufacturer, clearExistingControls, LineItemDisplayGridTypes.Price);
                     }
                     else
                     {
-                        AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerListPriceValue), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerListPriceValue), LineItemDisplayColumns.CustomerListPriceValue, LineItemDisplayPriceTypes.Manufacturer, clearExistingControls, LineItemDisplayGridTypes.Price, false);
+                        AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ListPrice), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ListPrice), LineItemDisplayColumns.ListPrice, LineItemDisplayPriceTypes.Manufacturer, clearExistingControls, LineItemDisplayGridTypes.Price, false);
                     }
                 }
 
@@ -1674,13 +1674,13 @@ namespace DorroTo.LineItemControl
                 priceDisplayParams.IntendedPriceToDisplay = LineItemInformation.ManufacturerExtended;
                 overridePricingDisplay = LineItemInformation.SharedResources.Settings.ProgrammingPoints.OverridePricingDisplay(priceDisplayParams);
                 
-                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.CustomerExtendedValue, LineItemDisplayPriceTypes.Manufacturer))
+                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.ExtendedPrice, LineItemDisplayPriceTypes.Manufacturer))
                 {
-                    AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerExtendedValue), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerExtendedValue), LineItemDisplayColumns.CustomerExtendedValue, LineItemDisplayPriceTypes.Manufacturer, clearExistingControls, LineItemDisplayGridTypes.Price);
+                    AddEditBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ExtendedPrice), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ExtendedPrice), LineItemDisplayColumns.ExtendedPrice, LineItemDisplayPriceTypes.Manufacturer, clearExistingControls, LineItemDisplayGridTypes.Price);
                 }
                 else
                 {
-                    AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CustomerExtendedValue), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CustomerExtendedValue), LineItemDisplayColumns.CustomerExtendedValue, LineItemDisplayPriceTypes.Manufacturer, clearExistingControls, LineItemDisplayGridTypes.Price, false);
+                    AddTextBlock((!overridePricingDisplay) ? priceDisplayParams.IntendedPriceToDisplay : priceDisplayParams.OveriddenPriceToDisplay, row, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ExtendedPrice), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ExtendedPrice), LineItemDisplayColumns.ExtendedPrice, LineItemDisplayPriceTypes.Manufacturer, clearExistingControls, LineItemDisplayGridTypes.Price, false);
                 }
             }
         }
@@ -1707,20 +1707,20 @@ namespace DorroTo.LineItemControl
             // For Lite we have only 1 row
 
             // Cell 0,0
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.ColumnExpander))
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.Expander))
             {
-                AddExpanderButtonForChildren(String.Empty, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ColumnExpander), LineItemInformation.GetButtonInformation(LineItemDisplayColumns.ColumnExpander, ButtonTypes.Expander), clearExistingControls, LineItemDisplayGridTypes.ControlGrid);
+                AddExpanderButtonForChildren(String.Empty, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Expander), LineItemInformation.GetButtonInformation(LineItemDisplayColumns.Expander, ButtonTypes.Expander), clearExistingControls, LineItemDisplayGridTypes.Main);
             }            
 
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.ColumnNumber))
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.LineNumber))
             {
-                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.ColumnNumber))
+                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.LineNumber))
                 {
-                    AddEditBlock(LineItemInformation.LineNumber, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ColumnNumber), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ColumnNumber), LineItemDisplayColumns.ColumnNumber, clearExistingControls, LineItemDisplayGridTypes.ControlGrid);
+                    AddEditBlock(LineItemInformation.LineNumber, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.LineNumber), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.LineNumber), LineItemDisplayColumns.LineNumber, clearExistingControls, LineItemDisplayGridTypes.Main);
                 }
                 else
                 {
-                    AddTextBlock(LineItemInformation.LineNumber, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ColumnNumber), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.ColumnNumber), 1, LineItemDisplayColumns.ColumnNumber, LineItemDisplayPriceTypes.None, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, LineItemInformation.LineNumberAlignment, false, 0, AdditionalDisplayRows.None);
+                    AddTextBlock(LineItemInformation.LineNumber, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.LineNumber), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.LineNumber), 1, LineItemDisplayColumns.LineNumber, LineItemDisplayPriceTypes.None, clearExistingControls, LineItemDisplayGridTypes.Main, LineItemInformation.LineNumberAlignment, false, 0, AdditionalDisplayRows.None);
                 }
             }
 
@@ -1729,11 +1729,11 @@ namespace DorroTo.LineItemControl
             {
                 if (LineItemInformation.AllowEdit(LineItemDisplayColumns.Quantity))
                 {
-                    AddEditBlock(LineItemInformation.Quantity.ToString(), LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Quantity), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Quantity), LineItemDisplayColumns.Quantity, clearExistingControls, LineItemDisplayGridTypes.ControlGrid);
+                    AddEditBlock(LineItemInformation.Quantity.ToString(), LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Quantity), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Quantity), LineItemDisplayColumns.Quantity, clearExistingControls, LineItemDisplayGridTypes.Main);
                 }
                 else
                 {
-                    AddTextBlock(LineItemInformation.Quantity.ToString(), LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Quantity), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Quantity), LineItemDisplayColumns.Quantity, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, false);
+                    AddTextBlock(LineItemInformation.Quantity.ToString(), LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Quantity), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Quantity), LineItemDisplayColumns.Quantity, clearExistingControls, LineItemDisplayGridTypes.Main, false);
                 }
             }
 
@@ -1742,31 +1742,31 @@ namespace DorroTo.LineItemControl
             {
                 if (LineItemInformation.AllowEdit(LineItemDisplayColumns.LeadTime))
                 {
-                    AddEditBlock(LineItemInformation.LeadTime, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.LeadTime), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.LeadTime), LineItemDisplayColumns.LeadTime, clearExistingControls, LineItemDisplayGridTypes.ControlGrid);
+                    AddEditBlock(LineItemInformation.LeadTime, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.LeadTime), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.LeadTime), LineItemDisplayColumns.LeadTime, clearExistingControls, LineItemDisplayGridTypes.Main);
                 }
                 else
                 {
-                    AddTextBlock(LineItemInformation.LeadTime, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.LeadTime), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.LeadTime), LineItemDisplayColumns.LeadTime, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, false);
+                    AddTextBlock(LineItemInformation.LeadTime, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.LeadTime), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.LeadTime), LineItemDisplayColumns.LeadTime, clearExistingControls, LineItemDisplayGridTypes.Main, false);
                 }
             }
 
             //Cell 1,3
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.PerUnitDiscount))
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.PKNumber))
             {
-                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.PerUnitDiscount))
+                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.PKNumber))
                 {
-                    AddEditBlock(LineItemInformation.PKVersion, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.PerUnitDiscount), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.PerUnitDiscount), LineItemDisplayColumns.PerUnitDiscount, clearExistingControls, LineItemDisplayGridTypes.ControlGrid);
+                    AddEditBlock(LineItemInformation.PKVersion, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.PKNumber), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.PKNumber), LineItemDisplayColumns.PKNumber, clearExistingControls, LineItemDisplayGridTypes.Main);
                 }
                 else
                 {
-                    AddTextBlock(LineItemInformation.PKVersion, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.PerUnitDiscount), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.PerUnitDiscount), LineItemDisplayColumns.PerUnitDiscount, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, false);
+                    AddTextBlock(LineItemInformation.PKVersion, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.PKNumber), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.PKNumber), LineItemDisplayColumns.PKNumber, clearExistingControls, LineItemDisplayGridTypes.Main, false);
                 }
             }
 
             // Cell 0,4
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.LineItemImage))
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.Image))
             {
-                CreateImageRecord(LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.LineItemImage), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.LineItemImage), clearExistingControls);
+                CreateImageRecord(LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Image), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Image), clearExistingControls);
             }
 
             // Cell 0,5
@@ -1774,57 +1774,57 @@ namespace DorroTo.LineItemControl
             {
                 if (LineItemInformation.AllowEdit(LineItemDisplayColumns.Description))
                 {
-                    AddEditBlock(LineItemInformation.Description, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Description), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Description), LineItemDisplayColumns.Description, clearExistingControls, LineItemDisplayGridTypes.ControlGrid);
+                    AddEditBlock(LineItemInformation.Description, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Description), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Description), LineItemDisplayColumns.Description, clearExistingControls, LineItemDisplayGridTypes.Main);
                 }
                 else if (LineItemInformation.SharedResources.Settings.AppObject.AppConfig.ShowLineItemLongDescriptionAsToolTip)
                 {
-                    AddTextBlock(LineItemInformation.Description, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Description), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Description), 1, LineItemDisplayColumns.Description, LineItemDisplayPriceTypes.None, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, WPFTextAlignment.Left, false, LineItemInformation.LongDescription);
+                    AddTextBlock(LineItemInformation.Description, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Description), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Description), 1, LineItemDisplayColumns.Description, LineItemDisplayPriceTypes.None, clearExistingControls, LineItemDisplayGridTypes.Main, WPFTextAlignment.Left, false, LineItemInformation.LongDescription);
                 }
                 else
                 {
                     // The lite description removes line feeds (true), so a multi-line description
                     // stays on one line.
-                    AddTextBlock(LineItemInformation.Description, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Description), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Description), LineItemDisplayColumns.Description, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, true);                    
+                    AddTextBlock(LineItemInformation.Description, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Description), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Description), LineItemDisplayColumns.Description, clearExistingControls, LineItemDisplayGridTypes.Main, true);                    
                 }
             }
 
             // Cell 0,6
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.Comment))
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.CommentRoom))
             {
-                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.Comment))
+                if (LineItemInformation.AllowEdit(LineItemDisplayColumns.CommentRoom))
                 {
-                    AddEditBlock(LineItemInformation.Comment, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Comment), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Comment), LineItemDisplayColumns.Comment, clearExistingControls, LineItemDisplayGridTypes.ControlGrid);
+                    AddEditBlock(LineItemInformation.Comment, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CommentRoom), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CommentRoom), LineItemDisplayColumns.CommentRoom, clearExistingControls, LineItemDisplayGridTypes.Main);
                 }
                 else
                 {
-                    AddTextBlock(LineItemInformation.Comment, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.Comment), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.Comment), LineItemDisplayColumns.Comment, clearExistingControls, LineItemDisplayGridTypes.ControlGrid, false);
+                    AddTextBlock(LineItemInformation.Comment, LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.CommentRoom), GetGridDisplayRowSpanForColumn(LineItemDisplayColumns.CommentRoom), LineItemDisplayColumns.CommentRoom, clearExistingControls, LineItemDisplayGridTypes.Main, false);
                 }
             }
 
 
             // Cell -, Cell 0,7
-            AddCustomerPrice(LIRowIndex, clearExistingControls, LineItemDisplayGridTypes.ControlGrid);
+            AddCustomerPrice(LIRowIndex, clearExistingControls, LineItemDisplayGridTypes.Main);
 
 
             /*
                 * Only display the icon display image if its column is turned "ON", and
                 * only if the line item has icons to be shown.
                 */
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.LineItemIconDisplay))
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.IconDisplay))
             {
                 // No icon-display image is shown for a line with no icons, even when its column is
                 // on.
                 if (LineItemInformation.IconList.Count > 0)
                 {
-                    AddIconDisplayImage(LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.LineItemIconDisplay), 1, clearExistingControls);
+                    AddIconDisplayImage(LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.IconDisplay), 1, clearExistingControls);
                 }
             }
 
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.ProductKeyMessage))
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.PKMessage))
             {
                 if (LineItemInformation.LineItemControlMessage.Length > 0)
                 {
-                    AddPKMessage(LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.ProductKeyMessage), 1, clearExistingControls);
+                    AddPKMessage(LIRowIndex, GetGridDisplayIndexForColumn(LineItemDisplayColumns.PKMessage), 1, clearExistingControls);
                 }
             }
         }
@@ -1873,7 +1873,7 @@ namespace DorroTo.LineItemControl
             // and panel are reused.
             if (border == null || !forPopup)
             {
-                border = FindOrCreateBorder(columnType, LineItemDisplayPriceTypes.None, ButtonTypes.None, createBorder, out exists, LineItemDisplayGridTypes.ControlGrid);
+                border = FindOrCreateBorder(columnType, LineItemDisplayPriceTypes.None, ButtonTypes.None, createBorder, out exists, LineItemDisplayGridTypes.Main);
             }
             else
             {
@@ -1934,13 +1934,13 @@ namespace DorroTo.LineItemControl
 
                 switch (lineItemDisplayIconInfo.LineItemColumn)
                 {
-                    case LineItemDisplayColumns.LineItemBrand:
+                    case LineItemDisplayColumns.BrandIcon:
                         if (LineItemInformation.SharedResources.Settings.AppObject.AppConfig.ShowBrandsIcon == true)
                         {
                             iconList = LineItemInformation.BrandIconList;
                         }
                         break;
-                    case LineItemDisplayColumns.LineItemIcons:
+                    case LineItemDisplayColumns.ExtraIcons:
                         if (LineItemInformation.SharedResources.Settings.ShowExtraIcons == true || LineItemInformation.SharedResources.Settings.ShowRemakeIcon == true)
                         {
                             iconList = LineItemInformation.IconList;
@@ -1967,7 +1967,7 @@ namespace DorroTo.LineItemControl
 
                     //If the Package Designer "manage publish version" field for a book is checked, then display the PV Number
                     //This should only be done when highlighting a book's locator icon.
-                    if (LineItemInformation.SharedResources.Settings.AppObject.AppConfig.ShowPublishVersion == true && forPopup == false && lineItemDisplayIconInfo.LineItemColumn == LineItemDisplayColumns.LineItemBrand &&
+                    if (LineItemInformation.SharedResources.Settings.AppObject.AppConfig.ShowPublishVersion == true && forPopup == false && lineItemDisplayIconInfo.LineItemColumn == LineItemDisplayColumns.BrandIcon &&
                         WPFLineItemContainer.LineItemViewOption != null)
                     {
                         // The labels go one row under the brand icons, in the same column.
@@ -2005,7 +2005,7 @@ namespace DorroTo.LineItemControl
 
                 // Second pass for brand icons: a further border holds the version labels. It
                 // reuses border1 only when that border already has a child.
-                if (forPopup == false && lineItemDisplayIconInfo.LineItemColumn == LineItemDisplayColumns.LineItemBrand &&
+                if (forPopup == false && lineItemDisplayIconInfo.LineItemColumn == LineItemDisplayColumns.BrandIcon &&
                     LineItemInformation.BrandIconList.Count > 0)
                 {
                     Boolean exists2 = false;
@@ -2078,7 +2078,7 @@ namespace DorroTo.LineItemControl
             if ((row > -1 && column > -1) || forPopUp)
             {
                 Boolean exists;
-                border = FindOrCreateBorder(LineItemDisplayColumns.LineItemIcons, LineItemDisplayPriceTypes.None, ButtonTypes.None, createOnly, out exists, LineItemDisplayGridTypes.ControlGrid);
+                border = FindOrCreateBorder(LineItemDisplayColumns.ExtraIcons, LineItemDisplayPriceTypes.None, ButtonTypes.None, createOnly, out exists, LineItemDisplayGridTypes.Main);
                 ScrollViewer viewer;
                 if (exists)
                 {
@@ -2096,7 +2096,7 @@ namespace DorroTo.LineItemControl
                     }
                     else
                     {
-                        StyleHelper.ApplyScrollViewerStyle(LineItemInformation.SharedResources.Styles, viewer, LineItemDisplayColumns.LineItemIcons, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
+                        StyleHelper.ApplyScrollViewerStyle(LineItemInformation.SharedResources.Styles, viewer, LineItemDisplayColumns.ExtraIcons, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
                     }
                     border.Child = viewer;
                 }
@@ -2110,7 +2110,7 @@ namespace DorroTo.LineItemControl
                 else
                 {
                     panel = new WrapPanel();
-                    StyleHelper.ApplyWrapPanelStyle(LineItemInformation.SharedResources.Styles, panel, LineItemDisplayColumns.LineItemIcons, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);                    
+                    StyleHelper.ApplyWrapPanelStyle(LineItemInformation.SharedResources.Styles, panel, LineItemDisplayColumns.ExtraIcons, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);                    
                     viewer.Content = panel;
                 }
                 panel.Height = Double.NaN;
@@ -2174,7 +2174,7 @@ namespace DorroTo.LineItemControl
             if (row > -1)
             {
                 Boolean exists;
-                Border border = FindOrCreateBorder(LineItemDisplayColumns.ProductKeyMessage, LineItemDisplayPriceTypes.None, ButtonTypes.None, createOnly, out exists, LineItemDisplayGridTypes.ControlGrid);
+                Border border = FindOrCreateBorder(LineItemDisplayColumns.PKMessage, LineItemDisplayPriceTypes.None, ButtonTypes.None, createOnly, out exists, LineItemDisplayGridTypes.Main);
                 WPFTextBlock txtBlock = new WPFTextBlock();
                 if (exists)
                 {
@@ -2183,7 +2183,7 @@ namespace DorroTo.LineItemControl
                 else
                 {
                     txtBlock = new WPFTextBlock();
-                    StyleHelper.ApplyTextBlockStyle(LineItemInformation.SharedResources.Styles, txtBlock, LineItemDisplayColumns.ProductKeyMessage, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
+                    StyleHelper.ApplyTextBlockStyle(LineItemInformation.SharedResources.Styles, txtBlock, LineItemDisplayColumns.PKMessage, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
                     txtBlock.Background = CreateBackgroundBrush(0);
                     border.Child = txtBlock;
                 }
@@ -2216,11 +2216,11 @@ namespace DorroTo.LineItemControl
             // The lite view is always 1.
             switch (type)
             {
-                case LineItemDisplayColumns.LineItemImage:
+                case LineItemDisplayColumns.Image:
                 case LineItemDisplayColumns.Description:
-                case LineItemDisplayColumns.Comment:
-                case LineItemDisplayColumns.CustomerPromotionDetails:
-                    if (LineItemInformation.SharedResources.Settings.LineItemControlView == LineItemControlViews.FullView)
+                case LineItemDisplayColumns.CommentRoom:
+                case LineItemDisplayColumns.Promotion:
+                    if (LineItemInformation.SharedResources.Settings.LineItemControlView == LineItemControlViews.Full)
                     {
                         if (LineItemInformation.SharedResources.Settings.ShowPromotionalCustomerPricing || (LineItemInformation.PriceRowIsVisible(LineItemPriceType.Manufacturer) && LineItemInformation.PriceRowIsVisible(LineItemPriceType.Dealer) && LineItemInformation.PriceRowIsVisible(LineItemPriceType.Customer)))
                         {
@@ -2232,8 +2232,8 @@ namespace DorroTo.LineItemControl
                         }
                     }
                     return 1;
-                case LineItemDisplayColumns.LineItemIcons:
-                    if (LineItemInformation.SharedResources.Settings.LineItemControlView == LineItemControlViews.FullView)
+                case LineItemDisplayColumns.ExtraIcons:
+                    if (LineItemInformation.SharedResources.Settings.LineItemControlView == LineItemControlViews.Full)
                     {
                         if (LineItemInformation.SharedResources.Settings.ShowPromotionalCustomerPricing || (LineItemInformation.PriceRowIsVisible(LineItemPriceType.Manufacturer) && LineItemInformation.PriceRowIsVisible(LineItemPriceType.Dealer) && LineItemInformation.PriceRowIsVisible(LineItemPriceType.Customer)))
                         {
@@ -2248,7 +2248,7 @@ namespace DorroTo.LineItemControl
                     {
                         return 1;
                     }
-                case LineItemDisplayColumns.CustomLineItemControl:
+                case LineItemDisplayColumns.LineItemControl:
                     // The plug-in's span. The text and edit helpers only support spans 1 to 4, so
                     // this value is never passed to them.
                     return 11;
@@ -2268,7 +2268,7 @@ namespace DorroTo.LineItemControl
             // 2 + 2 − 1 = 8; none gives 3.
             int span = 4;
             // We use all of the Row 2 to position the Icon display since its the first free column.
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.ColumnExpander))
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.Expander))
             {
                 span += 1;
             }
@@ -2278,7 +2278,7 @@ namespace DorroTo.LineItemControl
             {
                 span += 2;
             }
-            if (GetGridVisibleForColumn(LineItemDisplayColumns.PerUnitDiscount))
+            if (GetGridVisibleForColumn(LineItemDisplayColumns.PKNumber))
             {
                 span += 2;
             }            
@@ -2298,10 +2298,10 @@ namespace DorroTo.LineItemControl
             {
                 // An unknown grid type falls through to the control-grid rules.
                 default:
-                case LineItemDisplayGridTypes.ControlGrid:
+                case LineItemDisplayGridTypes.Main:
                     switch (type)
                     {
-                        case LineItemDisplayColumns.CustomLineItemControl:
+                        case LineItemDisplayColumns.LineItemControl:
                             // Dereferences the plug-in. Called only after
                             // CreateCustomWPFLineItemControl has produced one.
                             if (m_oCustomLineItemControl.ShowExpanderButton)
@@ -2312,7 +2312,7 @@ namespace DorroTo.LineItemControl
                             {
                                 return 1;
                             }
-                        case LineItemDisplayColumns.ColumnExpanderCustomLineItemControl:
+                        case LineItemDisplayColumns.CustomControlExpander:
                             return 1;
                         default:
                             return LineItemInformation.SharedResources.HeaderControl.ColumnList.GetColumn(type).DisplayIndex;
@@ -2323,9 +2323,9 @@ namespace DorroTo.LineItemControl
                     switch (type)
                     {
                         case LineItemDisplayColumns.PricingButton:
-                        case LineItemDisplayColumns.CustomerPriceValue:
-                        case LineItemDisplayColumns.CustomerListPriceValue:
-                        case LineItemDisplayColumns.CustomerExtendedValue:
+                        case LineItemDisplayColumns.Price:
+                        case LineItemDisplayColumns.ListPrice:
+                        case LineItemDisplayColumns.ExtendedPrice:
                             return LineItemInformation.SharedResources.HeaderControl.ColumnList.GetColumn(type).DisplayIndexForPriceGrid;
                         default:
                             return LineItemInformation.SharedResources.HeaderControl.ColumnList.GetColumn(type).DisplayIndex;
@@ -2368,7 +2368,7 @@ namespace DorroTo.LineItemControl
             {
                 default:
                     return GetGridDisplayIndexForColumn(type, LineItemDisplayGridTypes.Price);
-                case LineItemDisplayColumns.CustomLineItemControl:
+                case LineItemDisplayColumns.LineItemControl:
                     if (m_oCustomLineItemControl.ShowExpanderButton)
                     {
                         return 2;
@@ -2377,7 +2377,7 @@ namespace DorroTo.LineItemControl
                     {
                         return 1;
                     }
-                case LineItemDisplayColumns.ColumnExpanderCustomLineItemControl:
+                case LineItemDisplayColumns.CustomControlExpander:
                     return 1;
             }
         }
@@ -2454,7 +2454,7 @@ namespace DorroTo.LineItemControl
                    
                     switch (gridType)
                     {
-                        case LineItemDisplayGridTypes.ControlGrid:
+                        case LineItemDisplayGridTypes.Main:
                             LineItemGrid.Children.Add(oCellInformationBorder);
                             break;
                         case LineItemDisplayGridTypes.Price:
@@ -2522,7 +2522,7 @@ namespace DorroTo.LineItemControl
                         Grid.SetColumn(border, column);
                         switch (gridType)
                         {
-                            case LineItemDisplayGridTypes.ControlGrid:
+                            case LineItemDisplayGridTypes.Main:
                                 LineItemGrid.Children.Add(border);
                                 break;
                             case LineItemDisplayGridTypes.Price:
@@ -2544,7 +2544,7 @@ namespace DorroTo.LineItemControl
                     Grid.SetColumn(border, column);
                     switch (gridType)
                     {
-                        case LineItemDisplayGridTypes.ControlGrid:
+                        case LineItemDisplayGridTypes.Main:
                             LineItemGrid.Children.Add(border);
                             break;
                         case LineItemDisplayGridTypes.Price:
@@ -2599,7 +2599,7 @@ namespace DorroTo.LineItemControl
                     Grid.SetColumn(border, column);
                     switch (gridType)
                     {
-                        case LineItemDisplayGridTypes.ControlGrid:
+                        case LineItemDisplayGridTypes.Main:
                             LineItemGrid.Children.Add(border);
                             break;
                         case LineItemDisplayGridTypes.Price:
@@ -2624,7 +2624,7 @@ namespace DorroTo.LineItemControl
             if (row > -1 && column > -1)
             {
                 bool bIsDefaultTagNew;
-                Border cell = FindOrCreateBorder(LineItemDisplayColumns.LineItemIconDisplay, LineItemDisplayPriceTypes.None, ButtonTypes.None, createNewBorder, out bIsDefaultTagNew, LineItemDisplayGridTypes.ControlGrid);
+                Border cell = FindOrCreateBorder(LineItemDisplayColumns.IconDisplay, LineItemDisplayPriceTypes.None, ButtonTypes.None, createNewBorder, out bIsDefaultTagNew, LineItemDisplayGridTypes.Main);
                 Image newImage = (LineItemInformation.IconList.Count == 1) ? LineItemInformation.IconList[0] : null;
                 // Source and tooltip are set only on the generic image, so a single icon keeps its
                 // own.
@@ -2634,7 +2634,7 @@ namespace DorroTo.LineItemControl
                     newImage = new Image();
                 }
 
-                StyleHelper.ApplyImageStyle(LineItemInformation.SharedResources.Styles, newImage, LineItemDisplayColumns.LineItemIconDisplay, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
+                StyleHelper.ApplyImageStyle(LineItemInformation.SharedResources.Styles, newImage, LineItemDisplayColumns.IconDisplay, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
 
                 cell.Child = newImage;
 
@@ -2668,7 +2668,7 @@ namespace DorroTo.LineItemControl
         {
             // The border is placed even when there is no image, so the column keeps its cell.
             Boolean exists = false;
-            Border oCellInformationBorder = FindOrCreateBorder(LineItemDisplayColumns.LineItemImage, LineItemDisplayPriceTypes.None, ButtonTypes.None, createNewBorder, out exists, LineItemDisplayGridTypes.ControlGrid);
+            Border oCellInformationBorder = FindOrCreateBorder(LineItemDisplayColumns.Image, LineItemDisplayPriceTypes.None, ButtonTypes.None, createNewBorder, out exists, LineItemDisplayGridTypes.Main);
             BitmapImage oImage = null;
 
             oImage = LineItemInformation.DisplayImage;
@@ -2680,7 +2680,7 @@ namespace DorroTo.LineItemControl
 
                 oCellInformationBorder.Child = newImage;
                 newImage.Source = oImage;
-                StyleHelper.ApplyImageStyle(LineItemInformation.SharedResources.Styles, newImage, LineItemDisplayColumns.LineItemImage, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
+                StyleHelper.ApplyImageStyle(LineItemInformation.SharedResources.Styles, newImage, LineItemDisplayColumns.Image, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
 
                 // Make sure that we only allow clicking to see picture if picture means something
                 if ((LineItemInformation.HasBlankImage == false))
@@ -2766,12 +2766,12 @@ namespace DorroTo.LineItemControl
 
                 // A text box styled to follow the image gets its max height bound to the image
                 // column's width, so the two stay the same size.
-                if (txtEdit.BindMaxHeightToImageHeight && LineItemInformation.SharedResources.Settings.LineItemControlView == LineItemControlViews.FullView)
+                if (txtEdit.BindMaxHeightToImageHeight && LineItemInformation.SharedResources.Settings.LineItemControlView == LineItemControlViews.Full)
                 {
                     // This causes the image and the textbox to always share the same height.
                     // Create the binding definition
                     Binding bnd = new Binding();
-                    bnd.Source = LineItemInformation.SharedResources.HeaderControl.ColumnList.GetColumn(LineItemDisplayColumns.LineItemImage).Column;
+                    bnd.Source = LineItemInformation.SharedResources.HeaderControl.ColumnList.GetColumn(LineItemDisplayColumns.Image).Column;
                     bnd.Path = new PropertyPath("Width");
                     bnd.Mode = BindingMode.OneWay;
                     bnd.Converter = new GridLengthToDoubleConvertor();
@@ -2828,7 +2828,7 @@ namespace DorroTo.LineItemControl
                     txtEdit.MouseLeave += new MouseEventHandler(txt_MouseLeave);
                     txtEdit.PreviewDragOver += new DragEventHandler(txt_PreviewDragOver);                    
                 }
-                if (type == LineItemDisplayColumns.Comment)
+                if (type == LineItemDisplayColumns.CommentRoom)
                 {
                     // Only the comment box has a length limit, taken from the settings.
                     txtEdit.MaxLength = LineItemInformation.SharedResources.Settings.MaxCommentLength;
@@ -2849,7 +2849,7 @@ namespace DorroTo.LineItemControl
 
                     switch (gridType)
                     {
-                        case LineItemDisplayGridTypes.ControlGrid:
+                        case LineItemDisplayGridTypes.Main:
                             LineItemGrid.Children.Add(oCellInformationBorder);
                             break;
                         case LineItemDisplayGridTypes.Price:
@@ -2916,7 +2916,7 @@ namespace DorroTo.LineItemControl
                     
                     switch (gridType)
                     {
-                        case LineItemDisplayGridTypes.ControlGrid:
+                        case LineItemDisplayGridTypes.Main:
                             LineItemGrid.Children.Add(oCellInformationBorder);
                             break;
                         case LineItemDisplayGridTypes.Price:
@@ -2963,7 +2963,7 @@ namespace DorroTo.LineItemControl
             Grid grid = null;
             switch (gridType)
             {
-                case LineItemDisplayGridTypes.ControlGrid:
+                case LineItemDisplayGridTypes.Main:
                     grid = LineItemGrid;
                     break;
                 case LineItemDisplayGridTypes.Price:
@@ -3100,11 +3100,11 @@ namespace DorroTo.LineItemControl
             CellInformation cell = (CellInformation)((TextBox)sender).Tag;
             switch (cell.ColumnType)
             {
-                case LineItemDisplayColumns.Comment:
+                case LineItemDisplayColumns.CommentRoom:
                     txtEdit.Text = LineItemInformation.Comment;
                     txtEdit.ToolTip = txtEdit.Text;
                     break;
-                case LineItemDisplayColumns.CustomerPriceValue:
+                case LineItemDisplayColumns.Price:
                     // Only dealer and customer prices are restored. Manufacturer keys are left as
                     // typed.
                     switch (((CellInformationPrices)cell).PriceType)
@@ -3121,7 +3121,7 @@ namespace DorroTo.LineItemControl
                             break;
                     }
                     break;
-                case LineItemDisplayColumns.ColumnNumber:
+                case LineItemDisplayColumns.LineNumber:
                     txtEdit.Text = LineItemInformation.LineNumber;
                     txtEdit.ToolTip = txtEdit.Text;
                     break;
@@ -3334,7 +3334,7 @@ namespace DorroTo.LineItemControl
                     StyleHelper.ApplyTextBlockStyle(LineItemInformation.SharedResources.Styles, txtBlock, color, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
 
                     // The promotion details keep their own styled background.
-                    if (type != LineItemDisplayColumns.CustomerPromotionDetails)
+                    if (type != LineItemDisplayColumns.Promotion)
                     {
                         txtBlock.Background = CreateBackgroundBrush(0);
                     }
@@ -3346,7 +3346,7 @@ namespace DorroTo.LineItemControl
                      */
                     if (alignment != WPFTextAlignment.Left)
                     {
-                        txtBlock.TextAlignment = alignment;
+                        txtBlock.TextAlignment = (TextAlignment)alignment;
                         txtBlock.HorizontalAlignment = System.Windows.HorizontalAlignment.Stretch;
                     }
                 }
@@ -3360,12 +3360,12 @@ namespace DorroTo.LineItemControl
                 // border's cell information.
                 txtBlock.Tag = border.Tag;
 
-                if (txtBlock.BindMaxHeightToImageHeight && LineItemInformation.SharedResources.Settings.LineItemControlView == LineItemControlViews.FullView)
+                if (txtBlock.BindMaxHeightToImageHeight && LineItemInformation.SharedResources.Settings.LineItemControlView == LineItemControlViews.Full)
                 {
                     // This causes the image and the textbox to always share the same height.
                     // Create the binding definition
                     Binding bnd = new Binding();
-                    bnd.Source = LineItemInformation.SharedResources.HeaderControl.ColumnList.GetColumn(LineItemDisplayColumns.LineItemImage).Column;
+                    bnd.Source = LineItemInformation.SharedResources.HeaderControl.ColumnList.GetColumn(LineItemDisplayColumns.Image).Column;
                     bnd.Path = new PropertyPath("Width");
                     bnd.Mode = BindingMode.OneWay;
                     bnd.Converter = new GridLengthToDoubleConvertor();
@@ -3450,7 +3450,7 @@ namespace DorroTo.LineItemControl
 
                     switch (gridType)
                     {
-                        case LineItemDisplayGridTypes.ControlGrid:
+                        case LineItemDisplayGridTypes.Main:
                             LineItemGrid.Children.Add(border);
                             break;
                         case LineItemDisplayGridTypes.Price:
@@ -3675,14 +3675,14 @@ namespace DorroTo.LineItemControl
                 // A new popup each time the tooltip would open. The real tooltip is cancelled
                 // (Handled) and the popup shows the full icon list.
                 IconPopup = new Popup();
-                StyleHelper.ApplyPopUpStyle(LineItemInformation.SharedResources.Styles, IconPopup, LineItemDisplayColumns.LineItemIcons, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
+                StyleHelper.ApplyPopUpStyle(LineItemInformation.SharedResources.Styles, IconPopup, LineItemDisplayColumns.ExtraIcons, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
                 
                 if (LineItemInformation.SharedResources.Settings.AppObject.AppConfig.ShowPublishVersion == true)
                 {
                     List<LineItemDisplayIconInfo> lineItemIDIList = new List<LineItemDisplayIconInfo>();
                     // Rows and columns of -1 keep the popup's icon borders out of the grid.
-                    lineItemIDIList.Add(new LineItemDisplayIconInfo(-1, -1, LineItemDisplayColumns.LineItemBrand));
-                    lineItemIDIList.Add(new LineItemDisplayIconInfo(-1, -1, LineItemDisplayColumns.LineItemIcons));
+                    lineItemIDIList.Add(new LineItemDisplayIconInfo(-1, -1, LineItemDisplayColumns.BrandIcon));
+                    lineItemIDIList.Add(new LineItemDisplayIconInfo(-1, -1, LineItemDisplayColumns.ExtraIcons));
                     IconPopup.Child = AddIcons(lineItemIDIList, true);
                 }
                 else
@@ -3755,7 +3755,7 @@ namespace DorroTo.LineItemControl
                 TextBox txt = (TextBox)sender;
                 CellInformation cell = (CellInformation)((TextBox)sender).Tag;
 
-                if (cell.ColumnType == LineItemDisplayColumns.ColumnNumber || cell.ColumnType == LineItemDisplayColumns.Quantity)
+                if (cell.ColumnType == LineItemDisplayColumns.LineNumber || cell.ColumnType == LineItemDisplayColumns.Quantity)
                 {
                     string msg = LineItemControlResources.Strings.ThisFieldOnlyAllowsDigits;
 
@@ -3795,7 +3795,7 @@ namespace DorroTo.LineItemControl
                             // Example: "007" becomes "7" and "000" becomes "0".
                             if (newText.Length > 1)
                             {
-                                if (newText[0] == '0' && cell.ColumnType == LineItemDisplayColumns.ColumnNumber)
+                                if (newText[0] == '0' && cell.ColumnType == LineItemDisplayColumns.LineNumber)
                                 {
                                     while ( newText.Length > 1 && newText[0] == '0')
                                     {
@@ -3852,12 +3852,12 @@ namespace DorroTo.LineItemControl
                             // With installation lines on, a minus is allowed in the quantity when
                             // any line under the master can be installed, or when negative
                             // quantities are allowed. Line numbers never take a minus.
-                            if (LineItemInformation.SharedResources.Settings.AppObject.AppConfig.InstallationLinesEnabled && cell.ColumnType != LineItemDisplayColumns.ColumnNumber)
+                            if (LineItemInformation.SharedResources.Settings.AppObject.AppConfig.InstallationLinesEnabled && cell.ColumnType != LineItemDisplayColumns.LineNumber)
                             {
                                 bool isInstallable = false;
                                 foreach (clsLineItem oLineItem in LineItemInformation.LineItemMaster.LineItems)
                                 {
-                                    if (oLineItem.Installable == Installable.True)
+                                    if (oLineItem.Installable == Installable.Yes)
                                     {
                                         isInstallable = true;
                                         break;
@@ -3871,7 +3871,7 @@ namespace DorroTo.LineItemControl
                             }
                             else
                             {
-                                if (cell.ColumnType != LineItemDisplayColumns.ColumnNumber && LineItemInformation.SharedResources.Settings.AppObject.AppConfig.AllowNegativeLIQuantity)
+                                if (cell.ColumnType != LineItemDisplayColumns.LineNumber && LineItemInformation.SharedResources.Settings.AppObject.AppConfig.AllowNegativeLIQuantity)
                                 {
                                     break;
                                 }
@@ -3972,7 +3972,7 @@ namespace DorroTo.LineItemControl
             CellInformation cell = (CellInformation)txt.Tag;
             switch (cell.ColumnType)
             {
-                case LineItemDisplayColumns.Comment:
+                case LineItemDisplayColumns.CommentRoom:
                     // An unchanged comment does nothing. A changed one is saved only if allowed,
                     // and the box then shows the stored value, so a refused edit reverts.
                     if (LineItemInformation.Comment != txt.Text)
@@ -3993,7 +3993,7 @@ namespace DorroTo.LineItemControl
                         }
                     }
                     break;
-                case LineItemDisplayColumns.ColumnNumber:
+                case LineItemDisplayColumns.LineNumber:
                     // A refused line number reverts the box to the stored number.
                     if (LineItemInformation.AllowEditedText(cell.ColumnType, LineItemDisplayPriceTypes.None, txt.Text))
                     {
@@ -4005,7 +4005,7 @@ namespace DorroTo.LineItemControl
                         txt.ToolTip = txt.Text;
                     }
                     break;
-                case LineItemDisplayColumns.CustomerPriceValue:
+                case LineItemDisplayColumns.Price:
                     switch (((CellInformationPrices)cell).PriceType)
                     {
                         case LineItemDisplayPriceTypes.Dealer:
@@ -4080,7 +4080,7 @@ namespace DorroTo.LineItemControl
                         }
                     }
                     break;
-                case LineItemDisplayColumns.CrossReference:
+                case LineItemDisplayColumns.SKUIdentifier:
                         // The cross-reference works like the comment: unchanged text does nothing,
                         // and the box ends showing the stored SKUIdentifier.
                         if (LineItemInformation.SKUIdentifier != txt.Text)

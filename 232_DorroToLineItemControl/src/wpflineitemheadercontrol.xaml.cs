@@ -6,7 +6,7 @@ using System.Windows.Shapes;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using LineItemControlResources;
+using DorroTo.LineItemControl.LineItemControlResources;
 using ZALDETIA.ApplicationPrefs;
 using ZALDETIA.CommonLibrary.Brands;
 

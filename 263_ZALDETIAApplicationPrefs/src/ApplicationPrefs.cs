@@ -84,6 +84,10 @@ namespace ZALDETIA.ApplicationPrefs
         /// <summary>The report options last chosen, per report (when the configuration saves them).</summary>
         public ReportSettingsList SelectedReportSettings { get; set; } = new ReportSettingsList();
 
+        /// <summary>The line item header's column widths the user left, for the full view and for the other views.</summary>
+        public LineItemControlColumnList LineItemControlColumnsFull { get; set; } = new LineItemControlColumnList();
+        public LineItemControlColumnList LineItemControlColumnsLite { get; set; } = new LineItemControlColumnList();
+
         /// <summary>The user's standing answer to the vendor pricing reset question; none: ask each time.</summary>
         public IndependentPricingOptions? ResetVendorPricingPref { get; set; }
 
@@ -99,6 +103,9 @@ namespace ZALDETIA.ApplicationPrefs
         /// <summary>The main window's last bounds and state, and its splitters (0: not saved yet).</summary>
         public System.Drawing.Rectangle FormMainCoordinates { get; set; }
         public System.Windows.Forms.FormWindowState FormMainWindowState { get; set; }
+        /// <summary>The report viewer's last bounds and state (empty: not saved yet).</summary>
+        public System.Drawing.Rectangle FormPrintReportCoordinates { get; set; }
+        public System.Windows.Forms.FormWindowState FormPrintReportWindowState { get; set; }
         public int ProjectControlSplitterPosition { get; set; }
         public int ContactSplitterPosition { get; set; }
         /// <summary>How saves and orders are queued (the first value: straight to the server).</summary>
@@ -219,11 +226,20 @@ namespace ZALDETIA.ApplicationPrefs
             w.WriteStartElement("SelectedReportSettings");
             w.WriteRaw(SelectedReportSettings.GetSerialization());
             w.WriteEndElement();
+            w.WriteStartElement("LineItemControlColumnsFull");
+            w.WriteRaw(LineItemControlColumnsFull.GetSerialization());
+            w.WriteEndElement();
+            w.WriteStartElement("LineItemControlColumnsLite");
+            w.WriteRaw(LineItemControlColumnsLite.GetSerialization());
+            w.WriteEndElement();
             w.WriteElementString("OpenQuoteLimit", OpenQuoteLimit.ToString(System.Globalization.CultureInfo.InvariantCulture));
             w.WriteElementString("ProjectTreeFilterOverride", ProjectTreeFilterOverride.ToString(System.Globalization.CultureInfo.InvariantCulture));
             System.Drawing.Rectangle fm = FormMainCoordinates;
             w.WriteElementString("FormMainCoordinates", string.Join(",", fm.X, fm.Y, fm.Width, fm.Height));
             w.WriteElementString("FormMainWindowState", FormMainWindowState.ToString());
+            System.Drawing.Rectangle fp = FormPrintReportCoordinates;
+            w.WriteElementString("FormPrintReportCoordinates", string.Join(",", fp.X, fp.Y, fp.Width, fp.Height));
+            w.WriteElementString("FormPrintReportWindowState", FormPrintReportWindowState.ToString());
             w.WriteElementString("ProjectControlSplitterPosition", ProjectControlSplitterPosition.ToString(System.Globalization.CultureInfo.InvariantCulture));
             w.WriteElementString("ContactSplitterPosition", ContactSplitterPosition.ToString(System.Globalization.CultureInfo.InvariantCulture));
             w.WriteElementString("SaveInBackgroundOption", SaveInBackgroundOption.ToString());
@@ -307,6 +323,8 @@ namespace ZALDETIA.ApplicationPrefs
                     case "ProjectTreeGridSettings": if (n.FirstChild != null) ProjectTreeGridSettings.LoadSerialization(n.FirstChild); break;
                     case "ResetVendorPricingPref": ResetVendorPricingPref = (IndependentPricingOptions)int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
                     case "SelectedReportSettings": if (n.FirstChild != null) SelectedReportSettings.LoadSerialization(n.FirstChild); break;
+                    case "LineItemControlColumnsFull": LineItemControlColumnsFull = new LineItemControlColumnList(); if (n.FirstChild != null) LineItemControlColumnsFull.LoadSerialization(n.FirstChild); break;
+                    case "LineItemControlColumnsLite": LineItemControlColumnsLite = new LineItemControlColumnList(); if (n.FirstChild != null) LineItemControlColumnsLite.LoadSerialization(n.FirstChild); break;
                     case "OpenQuoteLimit": OpenQuoteLimit = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
                     case "ProjectTreeFilterOverride": ProjectTreeFilterOverride = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
                     case "FormMainCoordinates":
@@ -316,6 +334,13 @@ namespace ZALDETIA.ApplicationPrefs
                                 int.Parse(fmParts[2], System.Globalization.CultureInfo.InvariantCulture), int.Parse(fmParts[3], System.Globalization.CultureInfo.InvariantCulture));
                         break;
                     case "FormMainWindowState": FormMainWindowState = (System.Windows.Forms.FormWindowState)Enum.Parse(typeof(System.Windows.Forms.FormWindowState), n.InnerText); break;
+                    case "FormPrintReportCoordinates":
+                        string[] fpParts = n.InnerText.Split(',');
+                        if (fpParts.Length == 4)
+                            FormPrintReportCoordinates = new System.Drawing.Rectangle(int.Parse(fpParts[0], System.Globalization.CultureInfo.InvariantCulture), int.Parse(fpParts[1], System.Globalization.CultureInfo.InvariantCulture),
+                                int.Parse(fpParts[2], System.Globalization.CultureInfo.InvariantCulture), int.Parse(fpParts[3], System.Globalization.CultureInfo.InvariantCulture));
+                        break;
+                    case "FormPrintReportWindowState": FormPrintReportWindowState = (System.Windows.Forms.FormWindowState)Enum.Parse(typeof(System.Windows.Forms.FormWindowState), n.InnerText); break;
                     case "ProjectControlSplitterPosition": ProjectControlSplitterPosition = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
                     case "ContactSplitterPosition": ContactSplitterPosition = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
                     case "SaveInBackgroundOption": SaveInBackgroundOption = (QueueSaveType)Enum.Parse(typeof(QueueSaveType), n.InnerText); break;

@@ -43,7 +43,8 @@ namespace MindFusion.Scheduling.WinForms
         public int CellSize { get; set; } = 20;
         public TimeSpan CellTime { get; set; } = TimeSpan.FromMinutes(30);
         public List<DateTime> Dates { get; } = new List<DateTime>();
-        public TimeSpan StartTime { get; set; }
+        /// <summary>Where the timetable's day starts, in minutes from midnight (194 reads it so).</summary>
+        public int StartTime { get; set; }
         public int TimelineSize { get; set; }
         public int VisibleColumns { get; set; } = 1;
         public int WorkTimeStartHour { get; set; } = 8;

@@ -17,6 +17,9 @@ using ZALDETIA.ApplicationPrefs;
 using ZALDETIA.CustomUIFramework.Events;
 using System.Drawing.Drawing2D;
 using IDataAccessLib = ZALDETIA.IDataAccess;
+using CommonLibrary = ZALDETIA.CommonLibrary;
+using GlobalChanges = ZALDETIA.GlobalChanges;
+using WeltaRia.SpecialOrder;
 
 namespace WeltaRia.ClientApplication
 {
@@ -181,7 +184,7 @@ namespace WeltaRia.ClientApplication
 
                         if (AppObject.AppConfig.ForcePKVersionUpdateOnAlternateCreation)
                             fIsThereRemotePricing = true;
-                        var oBeforeAltQuoteWarningParam = new BeforeAlternateQuoteWarningParam(AppObject, oNewQuote, ChangeType.None, fKeepDealerPricing, fKeepCustomerPricing);
+                        var oBeforeAltQuoteWarningParam = new BeforeAlternateQuoteWarningParam(AppObject, oNewQuote, ChangeType.Standard, fKeepDealerPricing, fKeepCustomerPricing);
                         var oResultConf = m_oProgrammingPoints.BeforeAlternateQuoteWarning(oBeforeAltQuoteWarningParam);
                         if (!oResultConf.SkipUpdatePK &&
                             (PerformUpdateLineItems(oNewQuote, fKeepDealerPricing, oNewQuote.GetSpecialHeaderDataBool("ScreensRequired"), fKeepCustomerPricing,
@@ -269,7 +272,7 @@ namespace WeltaRia.ClientApplication
 
                             if (AppObject.AppConfig.ForcePKVersionUpdateOnAlternateCreation)
                                 fIsThereRemotePricing = true;
-                            var oBeforeAltQuoteWarningParam = new BeforeAlternateQuoteWarningParam(AppObject, oNewQuote, ChangeType.Global, fKeepDealerPricing, fKeepCustomerPricing);
+                            var oBeforeAltQuoteWarningParam = new BeforeAlternateQuoteWarningParam(AppObject, oNewQuote, ChangeType.GlobalChanges, fKeepDealerPricing, fKeepCustomerPricing);
                             var oResultConf = m_oProgrammingPoints.BeforeAlternateQuoteWarning(oBeforeAltQuoteWarningParam);
                             if (!oResultConf.SkipUpdatePK &&
                                 (PerformUpdateLineItems(oNewQuote, fKeepDealerPricing, oNewQuote.GetSpecialHeaderDataBool("ScreensRequired"), fKeepCustomerPricing,
@@ -328,7 +331,7 @@ namespace WeltaRia.ClientApplication
                     if (AppObject.RemoteDataAccessSQL != null)
                         oNewQuote.LastServerUpdate = AppObject.RemoteDataAccessSQL.GetServerTime();
 
-                    AppObject.LocalDataAccess.SetManufacturerOpenForRecentQuotes(oNewQuote.QuotationID, AppObject.User.UserID);
+                    AppObject.LocalDataAccess.UpdateUserRecentQuotesTable(oNewQuote.QuotationID, AppObject.User.UserID);
                 }
 
                 m_oProgrammingPoints.BeforeQuoteSaveEvent(new SaveQuoteInfo(AppObject, oNewQuote));
@@ -350,7 +353,7 @@ namespace WeltaRia.ClientApplication
                 }
 
                 if (fWasQuoteAlreadyOpened)
-                    m_oQuoteControl.DisplayQuote(oQuote.QuotationID);
+                    m_oQuoteControl.DisplayQuote(oQuote.QuotationID, null);
 
                 projectControl1.UpdateMe();
 
@@ -361,7 +364,7 @@ namespace WeltaRia.ClientApplication
                 if (oNewQuote.DealerVendors.Count == 0)
                     Current_OpenQuote(oNewQuote.QuotationID, false,
                         AppObject.User.ApplicationPreferences.DefaultStartTab, true,
-                        true, false, false, true, string.Empty);
+                        true, false, false, true, string.Empty, false);
             }
             finally
             {
@@ -377,12 +380,12 @@ namespace WeltaRia.ClientApplication
 
             AppObject.InsertPerformanceRecordTimed(dtStart.AddMilliseconds(nTimeToRunChangeProcesses), DateTime.Now,
                 CommonLibrary.PerformanceData.TimedInfoOperation.CreateAlternateBeforeClone,
-                true, CommonLibrary.ConfiguratorTypes.NULL);
+                true, CommonLibrary.ConfiguratorTypes.None);
 
             AppObject.InsertPerformanceRecordTimed(dtStart, DateTime.Now,
-                CommonLibrary.PerformanceData.TimedInfoOperation.CreateAlternate, true, CommonLibrary.ConfiguratorTypes.NULL);
+                CommonLibrary.PerformanceData.TimedInfoOperation.CreateAlternate, true, CommonLibrary.ConfiguratorTypes.None);
 
-            AppObject.InsertPerformanceRecordOperationTotals(CommonLibrary.PerformanceData.OperationType.CreateAlternate, true, CommonLibrary.ConfiguratorTypes.NULL);
+            AppObject.InsertPerformanceRecordOperationTotals(CommonLibrary.PerformanceData.OperationType.QuoteAlternateCreated, true, CommonLibrary.ConfiguratorTypes.None);
 
             return true;
         }
@@ -423,7 +426,7 @@ namespace WeltaRia.ClientApplication
                 }
                 else
                 {
-                    oQuote = oSQO.LoadQuote(quoteID, true, true, AppObject.AppConfig.ApplicationName);
+                    oQuote = oSQO.LoadQuote(quoteID, true, true, AppObject.AppConfig.ApplicationName, false);
                     if (oQuote == null)
                         return false;
                     fLockStatus = true;
@@ -458,7 +461,7 @@ namespace WeltaRia.ClientApplication
             {
                 m_oProgrammingPoints.RefreshQuote = false;
                 m_oQuoteControl.UpdateQuoteTabName(m_oQuoteControl.CurrentQuote.QuotationID);
-                m_oQuoteControl.DisplayQuote(m_oQuoteControl.CurrentQuote.QuotationID);
+                m_oQuoteControl.DisplayQuote(m_oQuoteControl.CurrentQuote.QuotationID, null);
                 m_oQuoteControl.CurrentQuote.OnSetQuoteDirty(true, m_oQuoteControl.CurrentQuote);
             }
         }
@@ -530,7 +533,7 @@ namespace WeltaRia.ClientApplication
         /// <returns>Guid of the copied quote; Empty guid if cancelled.</returns>
         private Guid OnCopyQuote(Guid gQuoteID, QuoteCopyOptions Options)
         {
-            return OnCopyQuote(gQuoteID, Options, false, string.Empty);
+            return OnCopyQuote(gQuoteID, Options, false, string.Empty, null);
         }
         #endregion
     }

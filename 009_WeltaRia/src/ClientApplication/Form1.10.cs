@@ -375,7 +375,7 @@ namespace WeltaRia.ClientApplication
 
 					if (AppObject.User.Manufacturer)
 					{
-						AppObject.LocalDataAccess.SetManufacturerOpenForRecentQuotes(gQuoteID, AppObject.User.UserID);
+						AppObject.LocalDataAccess.UpdateUserRecentQuotesTable(gQuoteID, AppObject.User.UserID);
 					}
 
 					// A manufacturer that opened with a lock but finds the server lock is only
@@ -701,8 +701,8 @@ namespace WeltaRia.ClientApplication
 
 							bSuccessActionSuccessful = oTemp.RunDealerVendorRemoteDataAccessFunction(AppObject.AppConfig, oDVP, RunFunctionAction.SaveVendorQuote,
 																		oDealerVendorRemoteDataAccessInputParameter,
-																		ref oDealerVendorRemoteDataAccessOutputParameter,
-																		ref bRemoteDataAccessVariablesSet);
+																		out oDealerVendorRemoteDataAccessOutputParameter,
+																		out bRemoteDataAccessVariablesSet);
 							// Process the quote back
 							if (oDealerVendorRemoteDataAccessOutputParameter.LastServerUpdate != DateTime.MinValue)
 							{
@@ -720,8 +720,8 @@ namespace WeltaRia.ClientApplication
 							oDealerVendorRemoteDataAccessInputParameter.VendorQuote = vendorQuote;
 							bSuccessActionSuccessful = oTemp.RunDealerVendorRemoteDataAccessFunction(AppObject.AppConfig, oDVP, RunFunctionAction.CalculateVendorQuote,
 																		oDealerVendorRemoteDataAccessInputParameter,
-																		ref oDealerVendorRemoteDataAccessOutputParameter,
-																		ref bRemoteDataAccessVariablesSet);
+																		out oDealerVendorRemoteDataAccessOutputParameter,
+																		out bRemoteDataAccessVariablesSet);
 						}
 
 						// When the remote-access variables could not be set, the result is ignored

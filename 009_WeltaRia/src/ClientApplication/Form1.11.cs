@@ -184,9 +184,9 @@ namespace WeltaRia.ClientApplication
                             && AppObject.RemoteDataAccess.HaveServerConnection(AppObject.AppConfig.SecureService)
                             )
                         {
-                            ReturnCodes DBReturnCode = ReturnCodes.DB_UPDATE_FAILURE;
+                            ReturnCodes DBReturnCode = ReturnCodes.UpdateFailed;
 
-                            if (ServerSave.DoServerSave(Quote, false, ref DBReturnCode))
+                            if (ServerSave.DoServerSave(Quote, false, ref DBReturnCode, false))
                             {
                                 // The local copy is saved again only after the server accepted it,
                                 // with Reopen set.

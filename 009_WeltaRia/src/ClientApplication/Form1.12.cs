@@ -120,7 +120,7 @@ namespace WeltaRia.ClientApplication
               fResult = m_oProgrammingPoints.BeforeQuoteSave(beforeSaveQuoteParameter);
             }
 
-            var result = HelperClasses.SeparationsHelper.UpdateCalnoVioStatusInformationForQuote(Quote, AppObject);
+            var result = HelperClasses.SeparationsHelper.UpdateCalnoVioStatusInformationForQuote(Quote, AppObject, false);
             if (result.Success && result.DataOutOfSync)
             {
                 System.Windows.Forms.MessageBox.Show(string.Format(CenterpointResources.Strings.ChangesHaveBeenMadeSinceTheLastTimeQuoteWasOpened + Environment.NewLine + Environment.NewLine + CenterpointResources.Strings.LinesOutOfSync + Environment.NewLine
@@ -309,7 +309,7 @@ namespace WeltaRia.ClientApplication
                             //=================
                             //INSERT THE START/STOP TIMES INTO THE DATABASE
                             //=================
-                            AppObject.InsertPerformanceRecordTimed(mydate, DateTime.Now, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.QuoteSave, (AppObject.User.Manufacturer == false));
+                            AppObject.InsertPerformanceRecordTimed(mydate, DateTime.Now, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.QuoteSave, (AppObject.User.Manufacturer == false), ConfiguratorTypes.None);
 
                             // The server step is for external users only. A failed server save
                             // returns false after the local save has already happened, so the
@@ -654,7 +654,7 @@ namespace WeltaRia.ClientApplication
                     // then it is cleared.
                     udtCQNew.oCurrentOpenQuote.IsNewQuote = true;
 
-                    m_oQuoteControl.AddQuoteTab(udtCQNew.oCurrentOpenQuote, AppObject.Clone(), false);
+                    m_oQuoteControl.AddQuoteTab(udtCQNew.oCurrentOpenQuote, AppObject.Clone(), false, null, true, null);
                     Form_UpdateTheWorld(udtCQNew.oCurrentOpenQuote);
                     udtCQNew.oCurrentOpenQuote.IsNewQuote = false;
                 }

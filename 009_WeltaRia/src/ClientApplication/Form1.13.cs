@@ -99,7 +99,7 @@ namespace WeltaRia.ClientApplication
                             case DialogResult.Yes:
                                 // Yes places the order again rather than doing a plain save. The
                                 // close goes ahead only if the reorder succeeds.
-                                blnAnswer = Current_OrderQuote(oQuote, false);
+                                blnAnswer = Current_OrderQuote(oQuote, false) == OrderSubmittalResult.OrderSuccessful;
                                 break;
                             case DialogResult.No:
                                 //----- We will end up discarding the entire quote -----
@@ -679,7 +679,7 @@ namespace WeltaRia.ClientApplication
                                     // that save fails, the old status is put back, but only for an
                                     // open quote.
                                     Quote.Status = QuoteStatus.Submitted;
-                                    WeltaRia.WebCommon.ReturnCodes ret = ReturnCodes.sndRes_Success;
+                                    WeltaRia.WebCommon.ReturnCodes ret = ReturnCodes.Success;
                                     if (oServerSave.DoServerSave(Quote, false, ref ret, this.fIsManufacturer))
                                     {
                                         if (this.fIsManufacturer)

@@ -64,7 +64,7 @@ namespace WeltaRia.ClientApplication
             {
                 ZALDETIABox.Show(Strings.PleaseSelectAQuote, Strings.QuoteCertify);
             }
-            else if ((SubmitOrderHelper.DetermineAllowableSendInActionsFromLIMStopTypes(Quote) & SubmitOrderHelper.DisplayedSendInActions.Certify) != 0)
+            else if ((SubmitOrderHelper.DetermineAllowableSendInActionsFromLIMStopTypes(Quote) & StopTypeAllowableAction.Certify) != 0)
             {
 
                 // A read-only quote only shows the notice; the flag skips every certify step, so
@@ -87,7 +87,7 @@ namespace WeltaRia.ClientApplication
                         string errorMessage = SubmitOrderHelper.ValidateQuoteEffectiveDate(Quote, AppObject,
                             Strings.QuotesCannotBeCertifiedWithAQuoteEffectiveDate,
                             Strings.QuotesCannotBeCertifiedWithAFutureQuoteEffectiveDate,
-                            AppObject.AppConfig.RequiredDataTabName);
+                            new object[] { AppObject.AppConfig.RequiredDataTabName });
                         if (errorMessage != null)
                         {
                             ZALDETIABox.Show(errorMessage, Strings.Notification, System.Windows.Forms.MessageBoxButtons.OK);
@@ -135,7 +135,7 @@ namespace WeltaRia.ClientApplication
                                                     // no longer allowed, this returns early and calls
                                                     // AfterQuoteCertifyAttempt itself, so the final call
                                                     // at the end of the method is skipped.
-                                                    if ((SubmitOrderHelper.DetermineAllowableSendInActionsFromLIMStopTypes(Quote) & SubmitOrderHelper.DisplayedSendInActions.Certify) == 0)
+                                                    if ((SubmitOrderHelper.DetermineAllowableSendInActionsFromLIMStopTypes(Quote) & StopTypeAllowableAction.Certify) == 0)
                                                     {
                                                         if (bThereIsOpenQuote)
                                                         {
@@ -606,7 +606,7 @@ namespace WeltaRia.ClientApplication
                                 bool bMergePricing = true;
                                 // Dealer pricing is not merged back into copied lines when
                                 // vendor-independent pricing changes are allowed.
-                                if(this.AppObject.AppConfig.AllowVendorIndependentPricingChanges == CommonLibrary.AllowVendorIndependentPricingChanges.Allowed)
+                                if(this.AppObject.AppConfig.AllowVendorIndependentPricingChanges == CommonLibrary.Quotation.AllowVendorIndependentPricingChanges.Always)
                                     bMergePricing = false;
                                 // The LIMs are looked up again by the old vendor quote because the
                                 // merge above has just changed the quote's lines.

@@ -109,12 +109,12 @@ namespace WeltaRia.ClientApplication {
             LineItemsOutOfDateReason reason;
             var results = SubmitOrderHelper.ShouldUpdateLinesBeforeOrder(AppObject, m_oProgrammingPoints, quote, location, true, out useCurrentPKVersion, out reason);
             switch (results) {
-                case SubmitOrderHelper.CheckForUpdatesResults.VersionNewerThanMinimum:
+                case SubmitOrderHelper.CheckForUpdatesResults.ServerHasUpdates:
                 CommonLibrary.ZALDETIABox.Show(
                                     CenterpointResources.Strings.NewProductKnowledgeHasBeenReleasedYouWillNeedToSaveYourQuoteLogOutOfTheApplicationAndLogIntoTheServerToGetTheLatestUpdatesBeforeSubmittingThisQuote,
                                     CenterpointResources.Strings.Error);
                 return DialogResult.No;
-                case SubmitOrderHelper.CheckForUpdatesResults.OutOfDate:
+                case SubmitOrderHelper.CheckForUpdatesResults.ShouldUpdate:
                 CommonLibrary.ZALDETIABox.Show(
                                     CenterpointResources.Strings.ThisQuoteHasLineItemsThatHaveOldProductKnowledgeTheseLineItemsMustBeConvertedBeforeContinuing,
                                     CenterpointResources.Strings.PKConversion);
@@ -285,7 +285,7 @@ namespace WeltaRia.ClientApplication {
             }
 
             // Ensure the master point data is available and hot
-            SeparationsHelper.MPStatusCheckResult mpStatus = SeparationsHelper.UpdateCalnoVioStatusInformationForQuote(Quote, AppObject);
+            SeparationsHelper.MPStatusCheckResult mpStatus = SeparationsHelper.UpdateCalnoVioStatusInformationForQuote(Quote, AppObject, false);
             if (mpStatus.Success && mpStatus.DataOutOfSync) {
                 MessageBox.Show(string.Format(CenterpointResources.Strings.ChangesHaveBeenMadeSinceTheLastTimeQuoteWasOpened + Environment.NewLine + Environment.NewLine + CenterpointResources.Strings.LinesOutOfSync + Environment.NewLine, AppObject.AppConfig.SystemNameRetailQuoteSingular) + string.Join(Environment.NewLine, mpStatus.OutOfSyncLines)
                     , CenterpointResources.Strings.Order, MessageBoxButtons.OK, MessageBoxIcon.Warning);
@@ -397,7 +397,7 @@ namespace WeltaRia.ClientApplication {
             if (Quote.ShipDate != DateTime.MinValue) {
                 foreach (clsLineItemMaster oLI in Quote) {
                     var clientInfo = AppObject.DataAccess.GetConfiguratorClientInfo(Quote.ClientID);
-                    bool autoReleaseScreens = clientInfo != null ? clientInfo.ReleaseScreensOption != AutoReleaseScoreensOption.None : false;
+                    bool autoReleaseScreens = clientInfo != null ? clientInfo.ReleaseScreensOption != ReleaseScreensOption.ImmediateRelease : false;
                     oLI.SetShipDateRecursive(Quote.ShipDate, autoReleaseScreens);
                 }
             }

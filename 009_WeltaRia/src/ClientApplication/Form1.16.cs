@@ -476,7 +476,7 @@ namespace WeltaRia.ClientApplication
 				// Cost is regenerated only for manufacturer users whose report asks for cost. If
 				// the update is not confirmed, no report is produced.
 				if(oSR.AvailableReportOptions != null && oSR.AvailableReportOptions.GenerateCost && AppObject.User.Manufacturer && PerformUpdateLineItems(oQuoteToPrint, true, false,
-					true, true, false, false, true, null) != DialogResult.OK)
+					true, true, false, false, true, null, System.Globalization.CultureInfo.InvariantCulture.LCID) != DialogResult.OK)
 				{
 					this.Cursor = Cursors.Default;
 					ZALDETIABox.Show(WeltaRia.CenterpointResources.Strings.GeneratingTheCostInformationFailedThePrintedQuoteWillNotBeCreated,
@@ -513,7 +513,7 @@ namespace WeltaRia.ClientApplication
 
 					// The recorded time starts before the save prompt, so it includes any time
 					// spent saving.
-					AppObject.InsertPerformanceRecordTimed(dtStartTime, DateTime.Now, oSR.PrintReport ? PerformanceData.TimedInfoOperation.PrintReport : PerformanceData.TimedInfoOperation.FaxReport, true);
+					AppObject.InsertPerformanceRecordTimed(dtStartTime, DateTime.Now, oSR.PrintReport ? PerformanceData.TimedInfoOperation.PrintReport : PerformanceData.TimedInfoOperation.FaxReport, true, ConfiguratorTypes.None);
 
 					List<SignedDocumentSignature> allSigs = null;
 
@@ -549,7 +549,7 @@ namespace WeltaRia.ClientApplication
 								{
 #pragma warning disable S2696 // Instance members should not write to "static" fields. Suppression added because of member 'AddPerformanceDataObject'.
 									PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(PerformanceData.OperationType.APReportOption, 
-										true, ConfiguratorTypes.eReportViewer, 1, optionName: optionName);
+										true, ConfiguratorTypes.eReportViewer, 1, false, null, optionName);
 #pragma warning restore S2696 // Instance members should not write to "static" fields.
 								}
 							}
@@ -608,7 +608,7 @@ namespace WeltaRia.ClientApplication
 
 					if (action == TabletReportViewerAction.Email)
 					{
-						FormEditFax.EmailQuoteReport(oPQR.PDFLocation, "", oQuoteToPrint.clientinfo.JobEmail, this, ref signEmailed);
+						FormEditFax.EmailQuoteReport(oPQR.PDFLocation, "", oQuoteToPrint.clientinfo.JobEmail, this, out signEmailed);
 					}
 
 					// The temporary PDF is deleted only after it has been attached or emailed.

@@ -353,13 +353,13 @@ namespace WeltaRia.ClientApplication
                 {
                     // Without a clone, the lines of the quote passed in are translated in place,
                     // so the caller's quote itself ends up in the report's language.
-                    if (PerformUpdateLineItems(quoteToPrint, true, suppressUpdateLineItemsMessagesSetting: false,
-                        suppressPI_prompt: true, showMarginBelowDialog: true, garbageCollect: false,
-                        onlyLinesNotInUserCultureCheck: false,  recalculatePricing: false,
-                        linesNotInCultureList: linesNotInSameCultureAsQuote, 
-                        userCultureLCID: newCultureLCID,
-                        aggInPricingParentheticalProp: false, cancelChangeCultureOperation: false, 
-                        formLanguageID: System.Threading.Thread.CurrentThread.CurrentUICulture.LCID) 
+                    if (PerformUpdateLineItems(quoteToPrint, true, false,
+                        true, true, false,
+                        false,  false,
+                        linesNotInSameCultureAsQuote, 
+                        newCultureLCID,
+                        false, false, 
+                        System.Threading.Thread.CurrentThread.CurrentUICulture.LCID) 
                         != DialogResult.OK)
                     {
                         ZALDETIABox.Show(Strings.TranslatingTheLineItemsFailedThePrintedQuoteWillNotBeCreated, Strings.Error, MessageBoxButtons.OK);

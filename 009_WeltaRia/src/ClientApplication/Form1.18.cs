@@ -556,7 +556,7 @@ namespace WeltaRia.ClientApplication
                 // Certify stays enabled only if at least one line allows the ENG stop type. A
                 // result with the ENG flag clear, e.g. NONE, disables it.
                 if ((SubmitOrderHelper.DetermineAllowableSendInActionsFromLIMStopTypes(oQuote) &
-                    clsLineItemMaster.StopTypes.ENG) == clsLineItemMaster.StopTypes.NONE)
+                    ZALDETIA.CommonLibrary.StopTypeAllowableAction.Certify) == ZALDETIA.CommonLibrary.StopTypeAllowableAction.None)
                 {
                     this.toolBarButtonCertify.Enabled = false;
                 }

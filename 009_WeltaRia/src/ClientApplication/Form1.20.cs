@@ -166,7 +166,7 @@ namespace WeltaRia.ClientApplication
 					if (oCustomUIFramework != null)
 					{
 						m_oCreateAltEventToken = oCustomUIFramework.GlobalEventAggregator.GetEvent<CreateAlternateFromCustomRegionEvent>()
-							.Subscribe(OnCreateAlternateFromCustomUI, false);
+							.Subscribe(OnCreateAlternateFromCustomUI);
 					}
 				}
 
@@ -177,7 +177,7 @@ namespace WeltaRia.ClientApplication
 					if (oCustomUIFramework != null)
 					{
 						m_oCopyQuoteEventToken = oCustomUIFramework.GlobalEventAggregator.GetEvent<CopyQuoteFromCustomRegionEvent>()
-							.Subscribe(OnCopyQuoteFromCustomUI, false);
+							.Subscribe(OnCopyQuoteFromCustomUI);
 					}
 				}
 				
@@ -188,7 +188,7 @@ namespace WeltaRia.ClientApplication
 					if (oCustomUIFramework != null)
 					{
 						m_oSendQuoteEventToken = oCustomUIFramework.GlobalEventAggregator.GetEvent<SendQuoteFromCustomRegionEvent>()
-							.Subscribe(OnSendQuoteFromCustomUI, false);
+							.Subscribe(OnSendQuoteFromCustomUI);
 					}
 				}
 
@@ -199,7 +199,7 @@ namespace WeltaRia.ClientApplication
 					if (oCustomUIFramework != null)
 					{
 						m_oSuggestionTriggeredActionEventToken = oCustomUIFramework.GlobalEventAggregator.GetEvent<SuggestionTriggeredActionFromCustomRegionEvent>()
-							.Subscribe(OnSuggestionTriggeredActionEventFromCustomUI, false);
+							.Subscribe(OnSuggestionTriggeredActionEventFromCustomUI);
 					}
 				}
 
@@ -208,13 +208,13 @@ namespace WeltaRia.ClientApplication
                 if (m_oRefreshQuoteDisplayEventToken == null)
                 {
                     m_oRefreshQuoteDisplayEventToken = m_oProgrammingPoints.GlobalEventAggregator.GetEvent<RefreshQuoteDisplayFromCustomRegionEvent>()
-                        .Subscribe(OnRefreshQuoteDisplayFromProgrammingPoints, false);
+                        .Subscribe(OnRefreshQuoteDisplayFromProgrammingPoints);
 
                     ABootstrapper oCustomUIFramework = m_oProgrammingPoints.GetCustomUIFrameworkInstance();
                     if (oCustomUIFramework != null)
                     {
                         m_oRefreshQuoteDisplayEventToken = oCustomUIFramework.GlobalEventAggregator.GetEvent<RefreshQuoteDisplayFromCustomRegionEvent>()
-                            .Subscribe(OnRefreshQuoteDisplayFromCustomUI, false);
+                            .Subscribe(OnRefreshQuoteDisplayFromCustomUI);
                     }
                 }
 				if (m_oPrintQuoteEventToken == null)
@@ -224,7 +224,7 @@ namespace WeltaRia.ClientApplication
 					if (oCustomUIFramework != null)
 					{
 						m_oPrintQuoteEventToken = oCustomUIFramework.GlobalEventAggregator.GetEvent<PrintQuoteFromCustomRegionEvent>()
-							.Subscribe(OnPrintQuoteFromCustomUI, false);
+							.Subscribe(OnPrintQuoteFromCustomUI);
 					}
 				}
 
@@ -236,7 +236,7 @@ namespace WeltaRia.ClientApplication
 					if (oCustomUIFramework != null)
 					{
 						m_oSaveAsQuoteEventToken = oCustomUIFramework.GlobalEventAggregator.GetEvent<SaveAsQuoteFromCustomRegionEvent>()
-							.Subscribe(SaveAsQuoteFromCustomUI, false);
+							.Subscribe(SaveAsQuoteFromCustomUI);
 					}
 				}
 

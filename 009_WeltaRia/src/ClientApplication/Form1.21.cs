@@ -121,7 +121,8 @@ namespace WeltaRia.ClientApplication
 			}
 			else
 			{
-				FormQuoteSearch formProjectSearch = new FormQuoteSearch(ParadigmPlus.WebCommon.QuoteSearchContext.ProjectSearch, oDataAccess, this.AppObject, fIsManufacturer, false, true);
+				FormQuoteSearch formProjectSearch = new FormQuoteSearch(oDataAccess, this.AppObject, fIsManufacturer, false, true, false, false, false);
+				formProjectSearch.SearchContext = ParadigmPlus.WebCommon.QuoteSearchContext.ProjectSearch;
 				DialogResult retVal = formProjectSearch.ShowDialog(this);
 				projectName =  formProjectSearch.ProjectName;
 				opportunityID = formProjectSearch.OpportunityID;
@@ -184,7 +185,7 @@ namespace WeltaRia.ClientApplication
 			ConfiguratorStruct oMyBuildConfigurator = null;
 			foreach(ConfiguratorStruct structConfigurator in (List<ConfiguratorStruct>)AppObject.LocalDataAccess.GetAllConfigurators(true))
 			{
-				if(structConfigurator.ConfiguratorType == ConfiguratorType.EPCQuoter)
+				if(structConfigurator.ConfiguratorType == (int)ConfiguratorType.EPCQuoter)
 				{
 					oMyBuildConfigurator = structConfigurator;
 					break;
@@ -238,7 +239,7 @@ namespace WeltaRia.ClientApplication
 			ConfiguratorStruct EPCQuoterConfiguratorStruct = null;
 			foreach(ConfiguratorStruct structConfigurator in (List<ConfiguratorStruct>)AppObject.LocalDataAccess.GetAllConfigurators(true))
 			{
-				if(structConfigurator.ConfiguratorType == ConfiguratorType.EPCQuoter)
+				if(structConfigurator.ConfiguratorType == (int)ConfiguratorType.EPCQuoter)
 				{
 					EPCQuoterConfiguratorStruct = structConfigurator;
 					break;
@@ -516,7 +517,7 @@ namespace WeltaRia.ClientApplication
 				FindAdditionalQuotesByProjectForForecast(ref oQuoteList, oQuote.ProjectName, oQuote.Opportunity.ID);
 
 				FormForecasting oForecastingForm = new FormForecasting(this.Icon, AppObject, oQuoteList, false, new List<Guid>(m_oCQ.Keys), null);
-				CurrentQuote oCurrentOpenCurrentQuote = m_oQuoteControl.CurrentQuote;
+				clsQuotation oCurrentOpenCurrentQuote = m_oQuoteControl.CurrentQuote;
 
 				if(oForecastingForm.ShowDialog(this) != DialogResult.OK)
 					bRetVal = false;
@@ -654,7 +655,7 @@ namespace WeltaRia.ClientApplication
 				// Building Data Structure
 				foreach (Guid quoteId in quoteIDsToDelete)
 				{
-					QuoteLimitedInfo tempQuote = AppObject.DataAccess.GetQuoteLimitedInfo(quoteId);
+					QuoteLimitedInfo tempQuote = AppObject.DataAccess.GetQuoteLimitedInfo(quoteId, false);
 					quoteLimitedInfo.Add(quoteId, tempQuote);
 
 					// checking on ordered quotes
@@ -725,7 +726,7 @@ namespace WeltaRia.ClientApplication
 						// when the shell is open in a tab.
 						if (quoteLimitedInfo[key].QuoteShell)
 						{
-							clsQuotation brief = this.oSQO.LoadQuote(key, false, false, AppObject.AppConfig.ApplicationName);
+							clsQuotation brief = this.oSQO.LoadQuote(key, false, false, AppObject.AppConfig.ApplicationName, false);
 							brief.QuoteShell = false;
 							this.oSQO.SaveQuote(brief, true, true);
 

@@ -25,6 +25,7 @@ using ZALDETIA.UpdatePK;
 using ZALDETIA.UpdatePKBusinessLogic;
 using ApplicationConfiguration = ZALDETIA.ApplicationConfiguration;
 using CommonLibrary = ZALDETIA.CommonLibrary;
+using PelneLor = ZALDETIA.PelneLor;
 
 namespace WeltaRia.ClientApplication
 {

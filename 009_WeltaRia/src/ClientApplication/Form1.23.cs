@@ -59,7 +59,7 @@ namespace WeltaRia.ClientApplication
                     // IsDownloadablePK can also set PKVersionMissing, which later changes what the
                     // missing-PK prompt shows.
                     if (LineItemMasterHelper.IsDownloadablePK(AppObject, versionInfo.ConfiguratorID,
-                        versionInfo.PKVersion, ref PKVersionMissing, ref m_oPKVersionList)) {
+                        versionInfo.PKVersion, out PKVersionMissing, ref m_oPKVersionList)) {
                         if (IHavePermissionToDownloadPK(versionInfo.VersionID)) {
                             PKDownloadInfo toAdd = new PKDownloadInfo();
                             toAdd.PKNumber = versionInfo.PKVersion;
@@ -123,7 +123,7 @@ namespace WeltaRia.ClientApplication
                         PKVersionMissing,
                         AppObject.AppConfig.ArchivedPKMessage,
                         bAlternate,
-                        _appObject: AppObject
+                        oAppObject: AppObject
                         );
                     MissingForm.ShowDialog(this);
                     NeedPrompt = MissingForm.Action;
@@ -520,11 +520,11 @@ namespace WeltaRia.ClientApplication
             foreach (PKBrandDependencies CatalogDependency in CatalogDependencies) {
                 int PKNumber = CatalogDependency.PKVersion;
 
-                // DummyList is passed by ref and reused across iterations. After this call it
+                // DummyList is an out argument reused across iterations. After this call it
                 // holds the brand files present for this version, so brands not in it are dropped
                 // below, keeping only those this check reports as absent.
-                if (!AppObject.LocalDataAccess.CheckForPKVersion(ConfiguratorID, PKNumber, true, RespectUserBrandAccess, CatalogDependency.Brands, false, ref DummyList) &&
-                    LineItemMasterHelper.IsDownloadablePK(AppObject, ConfiguratorID, PKNumber, ref PKVersionMissing, ref m_oPKVersionList)) {
+                if (!AppObject.LocalDataAccess.CheckForPKVersion(ConfiguratorID, PKNumber, true, RespectUserBrandAccess, CatalogDependency.Brands, false, out DummyList) &&
+                    LineItemMasterHelper.IsDownloadablePK(AppObject, ConfiguratorID, PKNumber, out PKVersionMissing, ref m_oPKVersionList)) {
                     //We have PK version absent
                     //We do not need to add brands that do not exists, a check later
                     //in the autoloader verified if all the brands are absent.
@@ -823,7 +823,7 @@ namespace WeltaRia.ClientApplication
                 }
 
                 if (AppObject.User.Manufacturer) {
-                    AppObject.LocalDataAccess.SetManufacturerOpenForRecentQuotes(gcoQuote.QuotationID, AppObject.User.UserID);
+                    AppObject.LocalDataAccess.UpdateUserRecentQuotesTable(gcoQuote.QuotationID, AppObject.User.UserID);
                 }
             } catch (Exception ex) {
                 gbSaveQuote = false;

@@ -189,7 +189,7 @@ namespace WeltaRia.ClientApplication {
             if (AppObject.AppConfig.HtmlTitleBar) {
                 // With no quote, the HTML title bar falls back to the generic Projects caption.
                 // The plain text control gets null instead.
-                if (null == BannerString) BannerString = DorroTo.Strings.Projects;
+                if (null == BannerString) BannerString = Strings.Projects;
                 string filePath = null;
                 try {
                     // HTMLTitleLock keeps concurrent title updates from reading the template and

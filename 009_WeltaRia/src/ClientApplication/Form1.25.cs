@@ -101,7 +101,7 @@ namespace WeltaRia.ClientApplication{
             {
                 bool Ok2Procceed = true;
                 // A null load ends the method without a message.
-                clsQuotation oq = oSQO.LoadQuote(QuoteID, false, false, AppObject.AppConfig.ApplicationName);
+                clsQuotation oq = oSQO.LoadQuote(QuoteID, false, false, AppObject.AppConfig.ApplicationName, false);
                 if (oq != null)
                 {
 
@@ -170,7 +170,7 @@ namespace WeltaRia.ClientApplication{
 
                                 // The quote is not open in this form, so it is saved right away
                                 // instead of being marked dirty.
-                                oSQO.SaveQuote(oq);
+                                oSQO.SaveQuote(oq, true, true);
                                 Cursor.Current = Cursors.Default;
                                 ZALDETIABox.Show(Strings.QuoteUpdated, Strings.UpdatePK);
                             }
@@ -415,7 +415,7 @@ namespace WeltaRia.ClientApplication{
             else
             {
                 // A quote that fails to load returns false without a message.
-                clsQuotation oq = oSQO.LoadQuote(gQuoteID, false, false, AppObject.AppConfig.ApplicationName);
+                clsQuotation oq = oSQO.LoadQuote(gQuoteID, false, false, AppObject.AppConfig.ApplicationName, false);
                 if (oq != null)
                 {
                     if (!VerifyLatestPKVersion(oq, false)) return false;
@@ -480,7 +480,7 @@ namespace WeltaRia.ClientApplication{
 
                                     // Saved only after the price fields are reset, so the stored
                                     // quote carries the reset field state.
-                                    oSQO.SaveQuote(oq);
+                                    oSQO.SaveQuote(oq, true, true);
                                     Cursor.Current = Cursors.Default;
                                     success = true;
                                     ZALDETIABox.Show(Strings.QuoteUpdated, Strings.UpdatePK2);
@@ -520,7 +520,7 @@ namespace WeltaRia.ClientApplication{
 
             // Works only on the stored copy. The quote is loaded, updated and saved without being
             // opened in the form.
-            clsQuotation oq = oSQO.LoadQuote(gQuoteID, false, false, AppObject.AppConfig.ApplicationName);
+            clsQuotation oq = oSQO.LoadQuote(gQuoteID, false, false, AppObject.AppConfig.ApplicationName, false);
 
             if (oq != null)
             {
@@ -547,7 +547,7 @@ namespace WeltaRia.ClientApplication{
                         Cursor.Current = Cursors.WaitCursor;
                         UpdateQuotePricing(oq);
                         m_oProgrammingPoints.BeforeQuoteSaveEvent(new SaveQuoteInfo(AppObject, oq));
-                        oSQO.SaveQuote(oq);
+                        oSQO.SaveQuote(oq, true, true);
                         Cursor.Current = Cursors.Default;
                         success = true;
                     }
@@ -608,7 +608,7 @@ namespace WeltaRia.ClientApplication{
                 Int32 intStylesheetID = Convert.ToInt32(RelatedQuotesImportingMode.ASK);
                 Boolean RelatedQuotesPresent = false;
                 // A silent import overwrites all related quotes; otherwise the user is asked.
-                ImportQuote(gQuoteID, (SuppressMessage ? RelatedQuotesImportingMode.OVERWRITE_ALL : RelatedQuotesImportingMode.ASK),
+                ImportQuote(gQuoteID, (SuppressMessage ? RelatedQuotesImportingMode.ALWAYS : RelatedQuotesImportingMode.ASK),
                             true, false, LoadAllLines, UseQuoteCache, ref intStylesheetID, ref RelatedQuotesPresent, false, true, suppressErrorMessage);
             }
         }

@@ -122,7 +122,7 @@ namespace WeltaRia.ClientApplication
 					}
 
 					// Add the workflow to the copy quote prior to displaying the new quote form.
-					if (Current_RunNewQuoteWorkflow(pQuote.ProjectName, defaultQuoteName, ref preNewQuoteFormQuote, pQuote, out endTime, out copyTime, out var useLatestPK, out var openNewRevision))
+					if (Current_RunNewQuoteWorkflow(pQuote.ProjectName, defaultQuoteName, ref preNewQuoteFormQuote, pQuote, out endTime, out copyTime, out var useLatestPK, out var openNewRevision, true))
 					{
 						var quoteResets = new QuoteResetFieldsForCopyOptions()
 						{
@@ -264,7 +264,7 @@ namespace WeltaRia.ClientApplication
 									{
 										preNewQuoteFormQuote.LastServerUpdate = AppObject.RemoteDataAccessSQL.GetServerTime();
 									}
-									AppObject.LocalDataAccess.SetManufacturerOpenForRecentQuotes(preNewQuoteFormQuote.QuotationID, AppObject.User.UserID);
+									AppObject.LocalDataAccess.UpdateUserRecentQuotesTable(preNewQuoteFormQuote.QuotationID, AppObject.User.UserID);
 								}
 								saveQuoteInfo = new SaveQuoteInfo(AppObject, preNewQuoteFormQuote, false);
 
@@ -371,7 +371,7 @@ namespace WeltaRia.ClientApplication
 				// well when it tries to set the mode on close.
 				if (fstatus && preNewQuoteFormQuote != null && !AppObject.VendorMode && preNewQuoteFormQuote.DealerVendors.Count == 0)
 				{
-					Current_OpenQuote(preNewQuoteFormQuote.QuotationID, false, AppObject.User.ApplicationPreferences.DefaultStartTab, true, true, false, SkipOpenQuoteCheck);
+					Current_OpenQuote(preNewQuoteFormQuote.QuotationID, false, AppObject.User.ApplicationPreferences.DefaultStartTab, true, true, false, SkipOpenQuoteCheck, true, string.Empty, false);
 					// Runs only when the copy is opened here, so it runs after Current_OpenQuote.
 					m_oProgrammingPoints.AfterQuoteSaveEvent(saveQuoteInfo);
 
@@ -415,7 +415,7 @@ namespace WeltaRia.ClientApplication
 				var milliseconds = copyTime.Millisecond - startTime.Millisecond + 1000 * (copyTime.Second - endTime.Second + 60 * (copyTime.Minute - endTime.Minute));
 				AppObject.InsertPerformanceRecordTimed(startTime.AddMilliseconds(milliseconds), DateTime.Now, TimedInfoOperation.CopyTime, true, ConfiguratorTypes.Any);
 				AppObject.InsertPerformanceRecordTimed(startTime, DateTime.Now, TimedInfoOperation.CopyQuote, true, ConfiguratorTypes.Any);
-				AppObject.InsertPerformanceRecordOperationTotals(OperationType.Copy, true, ConfiguratorTypes.Any, null);
+				AppObject.InsertPerformanceRecordOperationTotals(OperationType.Copy, true, ConfiguratorTypes.Any, null, false, string.Empty);
 				var dSource = (DealerVendorProcessList)AppObject.VendorProcessList;
 				// Stops the vendors started for the source quote on every exit path, including
 				// early returns and exceptions.
@@ -588,7 +588,7 @@ namespace WeltaRia.ClientApplication
 				{
 					m_oQuoteHeaderControl2.UpdateQuoteHeader(oQuote, oDataAccess.GetClientsForUserCount(AppObject.User.UserID, AppObject.User.Manufacturer));
 				}
-				foreach (NameValue.clsNameValue nv in m_oQuoteHeaderControl1.ConfiguratorValues)
+				foreach (ZALDETIA.CommonLibrary.NameValue.clsNameValue nv in m_oQuoteHeaderControl1.ConfiguratorValues)
 				{
 					currentAppObject.User.UpdateUserSecurityForConfigurator(nv.Name, nv.Value);
 				}

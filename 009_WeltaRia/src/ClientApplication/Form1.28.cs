@@ -449,7 +449,7 @@ namespace WeltaRia.ClientApplication
                 {
                     int numImportTries = 1;
                     bool exportQuoteSucceeded = false;
-                    ImportQuote(oCSOI.ParentQuoteID, RelatedQuotesImportingMode.NEVER, false, false, true, false, ref numImportTries, ref exportQuoteSucceeded, true, true);
+                    ImportQuote(oCSOI.ParentQuoteID, RelatedQuotesImportingMode.NEVER, false, false, true, false, ref numImportTries, ref exportQuoteSucceeded, true, true, false);
                 }
                 else
                     return;
@@ -497,7 +497,7 @@ namespace WeltaRia.ClientApplication
                     int numImportTries = 1;
                     bool exportQuoteSucceeded = false;
                     if (ImportQuote(oParentQuote.QuotationID, RelatedQuotesImportingMode.NEVER, false, false, true, false,
-                                    ref numImportTries, ref exportQuoteSucceeded, true, true))
+                                    ref numImportTries, ref exportQuoteSucceeded, true, true, false))
                     {
                         Guid quoteID = oParentQuote.QuotationID;
                         oParentQuote = oSQO.LoadQuote(quoteID, true, false, AppObject.AppConfig.ApplicationName, false);
@@ -707,7 +707,7 @@ namespace WeltaRia.ClientApplication
                 {
                     //OPEN THE QUOTE
                     Current_OpenQuote(oCSOI.ChildQuote.QuotationID, true,
-                        AppObject.User.ApplicationPreferences.DefaultStartTab, false, true, true, false, true);
+                        AppObject.User.ApplicationPreferences.DefaultStartTab, false, true, true, false, true, string.Empty, false);
                     // oChildQuote can differ from the saved quote when an existing order was
                     // rebuilt, so the count and the selected master may come from different
                     // objects.

@@ -127,7 +127,7 @@ namespace WeltaRia.ClientApplication {
         return false;
       }
 
-      if (this.AppObject.User.ValidateSecurity(UserManagementItems.OrderIntegrationExport)) {
+      if (this.AppObject.User.ValidateSecurity(UserManagementItemsAsString.OrderIntegrationExport)) {
         ClientOrderIntegrationData integrationData = null;
         // The cached integration data is reused only when it belongs to the quote's client;
         // otherwise it is fetched for that client.
@@ -278,8 +278,8 @@ namespace WeltaRia.ClientApplication {
       if (!this.AppObject.User.Manufacturer) {
         AppObject.LocalDataAccess.DeleteTemporarySavedQuotes();
 
-        if (AppObject.NetworkIsAvailable && AppObject.AppConfig.AutoDeleteQuoteOnExit && !AppObject.User.ValidateSecurity(UserManagementItems.DisableAutoQuoteDelete) &&
-          !AppObject.User.ValidateSecurity(UserManagementItems.HideProjectTree)) {
+        if (AppObject.NetworkIsAvailable && AppObject.AppConfig.AutoDeleteQuoteOnExit && !AppObject.User.ValidateSecurity(UserManagementItemsAsString.DisableAutoQuoteDelete) &&
+          !AppObject.User.ValidateSecurity(UserManagementItemsAsString.HideProjectTree)) {
 
           List<Guid> quotesToDelete = projectControl1.QuotesToDeleteOnLogOff();
           foreach (Guid deleteQuoteID in quotesToDelete) {
@@ -631,7 +631,7 @@ namespace WeltaRia.ClientApplication {
         toolBarButtonContractBook.Image = Resources.XPBooking;
         toolBarButtonContractBook.Enabled = AppObject.NetworkIsAvailable;
 
-        if (AppObject.User.ValidateSecurity(UserManagementItems.CannotEditContractedQuotes)) {
+        if (AppObject.User.ValidateSecurity(UserManagementItemsAsString.CannotEditContractedQuotes)) {
           bool tmp;
           const bool bIsEditable = true;
           // The dictionary entry is copied out, passed by ref to the read-only checks and written

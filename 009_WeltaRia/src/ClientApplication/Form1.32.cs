@@ -213,7 +213,7 @@ namespace WeltaRia.ClientApplication
                     AppObject.GetQuoteDirtyData(oQuoteToLoad);
                     // The programming-point hook can veto the update of a loaded quote. This only
                     // sets bSucceeded to false; nothing else is shown here.
-                    if (!m_oProgrammingPoints.BeforeQuoteUpdatePK(new BeforeAndAfterQuoteUpdatePKInfo(AppObject, oQuoteToLoad)))
+                    if (!m_oProgrammingPoints.BeforeQuoteUpdatePK(new BeforeAndAfterQuoteUpdatePKInfo(AppObject, oQuoteToLoad, null)))
                     {
                         bSucceeded = false;
                     }
@@ -632,7 +632,7 @@ namespace WeltaRia.ClientApplication
 
         private void FileNewPOMenuItem_Click(object sender, EventArgs e)
         {
-            Current_NewQuote(AppObject.AppConfig.DefaultProjectName, AppObject.AppConfig.DefaultQuoteName, true, ChildQuoteTypes.None);
+            Current_NewQuote(AppObject.AppConfig.DefaultProjectName, AppObject.AppConfig.DefaultQuoteName, true, ChildQuoteTypes.None, Guid.Empty, true, Guid.Empty);
         }
 
         private void menuItemPKManagement_Click(object sender, EventArgs e)

@@ -159,7 +159,7 @@ namespace WeltaRia.ClientApplication
             this.AppObject,
             ds,
             lowSecurityOkay, 
-            helper.GetConfiguratorsForUser()
+            helper.GetConfiguratorsForUser(false)
          );
 
          if(null != frmPref)
@@ -449,7 +449,7 @@ namespace WeltaRia.ClientApplication
       private void menuItemExportManagement_Click(object sender, System.EventArgs e)
       {
          //User wants to export a quote.
-         WeltaRia.QuoteExport.FormExportMain exportMain = new WeltaRia.QuoteExport.FormExportMain(this.Icon, this.em);
+         WeltaRia.FormExportMain exportMain = new WeltaRia.FormExportMain(this.Icon, this.em);
          exportMain.ShowDialog(this);
       }
 
@@ -653,7 +653,7 @@ namespace WeltaRia.ClientApplication
             for (int i = 0; i < errorCodes.Length; i++)
             {
                OperationType opType = (OperationType)(errorCodes[i]);
-               AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(opType, true, ConfiguratorTypes.All, null);
+               AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(opType, true, ConfiguratorTypes.All, null, false, string.Empty);
             }
          }
       }
@@ -871,7 +871,7 @@ namespace WeltaRia.ClientApplication
          }
 
          // The timing record is written on every route, including failures and queued downloads.
-         this.AppObject.InsertPerformanceRecordTimed(timeStart, DateTime.Now, TimedInfoOperation.ImportQuote);
+         this.AppObject.InsertPerformanceRecordTimed(timeStart, DateTime.Now, TimedInfoOperation.ImportQuote, true, ConfiguratorTypes.All);
 
          return retVal;
       }
@@ -901,7 +901,7 @@ namespace WeltaRia.ClientApplication
                // Import without asking when the stored choice is WITHPROMPT, or when it is still
                // ASK and this call's mode is ALWAYS. The question is shown only when both the
                // stored choice and this call's mode are ASK.
-               if (childParentPrompt == Convert.ToInt32(RelatedQuotesImportingMode.WITHPROMPT) || (childParentPrompt == Convert.ToInt32(RelatedQuotesImportingMode.ASK) && (checkForRelatedQuotes == RelatedQuotesImportingMode.ALWAYS || ((checkForRelatedQuotes == RelatedQuotesImportingMode.ASK &&
+               if (childParentPrompt == Convert.ToInt32(RelatedQuotesImportingMode.ASK) || (childParentPrompt == Convert.ToInt32(RelatedQuotesImportingMode.ASK) && (checkForRelatedQuotes == RelatedQuotesImportingMode.ALWAYS || ((checkForRelatedQuotes == RelatedQuotesImportingMode.ASK &&
                   ZALDETIABox.Show(message, "Import", MessageBoxButtons.YesNo) == DialogResult.Yes)))))
                {
                   // Setting ALWAYS makes later siblings and cousins in the same run import without

@@ -802,7 +802,7 @@ namespace WeltaRia.ClientApplication {
         {
             // Each call builds a new configurator wrapper for the newest price-configurator
             // version, so names always come from the latest local version.
-            int newestVersion = AppObject.LocalDataAccess.GetNewestVersion(AppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.PriceConfigurator));
+            ZALDETIA.CommonLibrary.ConfiguratorStruct newestVersion = AppObject.LocalDataAccess.GetNewestVersion(AppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.PriceConfigurator));
             ZALDETIA.CallOldParadigm.CallConfigurator configuratorWrapper = new ZALDETIA.CallOldParadigm.CallConfigurator(newestVersion, AppObject, m_oProgrammingPoints, null, null);
             return configuratorWrapper.GetBomItemNames(brandID, itemType); 
         }

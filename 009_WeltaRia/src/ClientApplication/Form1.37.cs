@@ -54,10 +54,10 @@ namespace WeltaRia.ClientApplication
                 // The return setup fills FormLISetup, HiddenLineIDs and the pre-return snapshot.
                 // AfterReturnForm uses that snapshot after the dialog closes.
                 if (GetReturnFormSetup(FormLISetup, oParentQuote, oChildQuote, ref HiddenLineIDs, AppObject, PreReturnLineItemMasterList) == true)
-                    AllowEdit = m_oProgrammingPoints.BeforeOpenReturn(FormLISetup, ref oParentQuote, ref oChildQuote, ref HiddenLineIDs, AppObject);
+                    AllowEdit = m_oProgrammingPoints.BeforeOpenReturn(FormLISetup, oParentQuote, oChildQuote, ref HiddenLineIDs, AppObject);
             }
             else
-                AllowEdit = m_oProgrammingPoints.BeforeOpenCreditMemo(FormLISetup, ref oParentQuote, ref oChildQuote, ref HiddenLineIDs, AppObject);
+                AllowEdit = m_oProgrammingPoints.BeforeOpenCreditMemo(FormLISetup, oParentQuote, oChildQuote, ref HiddenLineIDs, AppObject);
             if (AllowEdit == false)
                 return false;
 
@@ -70,11 +70,11 @@ namespace WeltaRia.ClientApplication
                 // Each type has its own edit right: returns check CanModifyReturns and credit
                 // memos check CanModifyCredits. The dialog still opens without the right, but in
                 // read-only mode.
-                LISelect.ReadOnly = !AppObject.User.ValidateSecurity(Securities.CanModifyReturns);
+                LISelect.ReadOnly = !AppObject.User.ValidateSecurity(UserManagementItemsAsString.CanModifyReturns);
             }
             else
             {
-                LISelect.ReadOnly = !AppObject.User.ValidateSecurity(Securities.CanModifyCredits);
+                LISelect.ReadOnly = !AppObject.User.ValidateSecurity(UserManagementItemsAsString.CanModifyCredits);
             }
 
             // The user is warned before the dialog opens, because edits in read-only mode are
@@ -603,7 +603,7 @@ namespace WeltaRia.ClientApplication
             try
             {
                 // clear existing UNC after disk drive
-                if (ZALDETIA.CommonLibrary.FileSystemHelper.FullDirectoryPathExists(CacheData.CacheDirectory) == true)
+                if (ZALDETIA.CommonLibrary.UI.FileSystemHelper.FullDirectoryPathExists(CacheData.CacheDirectory) == true)
                 {
                     // A null UNC path is treated as empty on both sides, so a null path compares
                     // equal to an empty one.
@@ -652,7 +652,7 @@ namespace WeltaRia.ClientApplication
         #region "(Tool) Manage Queue Groups"
         private void GroupManagementMenuItem_Click(object sender, EventArgs e)
         {
-            Form FormGroupManagement = new FormGroupManagement(AppObject, true);
+            Form FormGroupManagement = new FormGroupManagement(AppObject, null);
             FormGroupManagement.Icon = this.Icon;
             FormGroupManagement.ShowDialog(this);
         }

@@ -437,7 +437,7 @@ namespace WeltaRia.ClientApplication
                     }
                     else
                     {
-                        ParadigmPlus.CentralizedContacts.Screens.SearchSelectForm sfc = WeltaRia.CentralizedContacts.CentralizedContacts.CreateCCSearchForm(AppObject, this.Icon);
+                        System.Windows.Forms.Form sfc = (System.Windows.Forms.Form)WeltaRia.CentralizedContacts.CentralizedContacts.CreateCCSearchForm(AppObject, this.Icon);
                         sfc.ShowDialog(this);
                     }
                 }
@@ -465,7 +465,7 @@ namespace WeltaRia.ClientApplication
             }
             else
             {
-                ParadigmPlus.CentralizedContacts.Screens.SearchSelectForm sfc = WeltaRia.CentralizedContacts.CentralizedContacts.CreateCCSearchForm(AppObject, this.Icon);
+                System.Windows.Forms.Form sfc = (System.Windows.Forms.Form)WeltaRia.CentralizedContacts.CentralizedContacts.CreateCCSearchForm(AppObject, this.Icon);
                 sfc.ShowDialog(this);
             }
 
@@ -580,7 +580,7 @@ namespace WeltaRia.ClientApplication
             if (this.AppObject.AppConfig.TouchTimeConfiguration.Enabled)
             {
                 using (EditServiceLine esl = new EditServiceLine(serviceLine, lim, AppObject, serviceLine.OverrideDealerPrice,
-                                                                    serviceLine.OverrideCustomerPrice))
+                                                                    serviceLine.OverrideCustomerPrice, false, 0, m_oQuoteControl.CurrentQuote, false))
                 {
                     esl.Initialize();
                     esl.SaveData();

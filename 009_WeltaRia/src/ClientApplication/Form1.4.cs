@@ -82,7 +82,7 @@ namespace WeltaRia.ClientApplication
                 // The export manager exists only while the export menu does. em is null whenever
                 // the dealer-integration export item was not added, including for every
                 // manufacturer.
-                this.em = new QuoteExport.ExportManager(this.AppObject);
+                this.em = new ExportManager(this.AppObject);
             }
             else
             {

@@ -63,7 +63,7 @@ namespace WeltaRia.ClientApplication
         private static void KillOrphanedVendorProcesses(ZALDETIA.ApplicationObject.clsApplicationObject appObject)
         {
             //Stop/kill any previously existing dealer vendor instances..
-            int[] iProcessIDs = appObject.LocalDataAccess.GetAllDealerVendorProcessIDs();
+            List<int> iProcessIDs = appObject.LocalDataAccess.GetAllDealerVendorProcessIDs();
             // A recorded process ID may no longer exist, or Windows may have given it to an
             // unrelated program. The process-name check below keeps such a program from being
             // killed.

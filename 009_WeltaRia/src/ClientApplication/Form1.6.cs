@@ -87,7 +87,7 @@ namespace WeltaRia.ClientApplication
                             // The target quote is displayed before the edit request because
                             // PerformEditRequest and the save below work through
                             // m_oQuoteControl.CurrentQuote.
-                            m_oQuoteControl.DisplayQuote(targetID);
+                            m_oQuoteControl.DisplayQuote(targetID, null);
 
                             if (copiedLine != null)
                             {

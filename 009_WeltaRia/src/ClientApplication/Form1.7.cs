@@ -245,8 +245,8 @@ namespace WeltaRia.ClientApplication
                     }
                     if (AppObject != null)
                     {
-                        // To prevent a hang on exit, we only save the view settings if they have changed
-                        projectControl1.SaveCurrentViewSettings(onlyIfChanged: true);
+                        // The current view, with its sorting, goes into the preferences saved below.
+                        projectControl1.SaveCurrentViewSettings(true);
 
                         AppObject.User.ApplicationPreferences.Save();
                     }

@@ -809,9 +809,9 @@ namespace WeltaRia.ClientApplication
 
 			foreach (ConfiguratorStruct oConfigurator in AppObject.LocalDataAccess.GetAllConfigurators(true, true))
 			{
-				if (oConfigurator.ConfiguratorType == ConfiguratorTypes.Quail)
+				if ((ConfiguratorTypes)oConfigurator.ConfiguratorType == ConfiguratorTypes.Quail)
 				{
-					List<ZALDETIA.CommonLibrary.Brands.PKBrandDependencies> oMissingDependencies;
+					List<ZALDETIA.AutoloaderLib.PKBrandDependencies> oMissingDependencies;
 
 					//Queue the main PK when its folder is missing
 					if (!AppObject.LocalDataAccess.PKFolderExists(oConfigurator.ConfiguratorID, oConfigurator.PKVersion, Brands, RespectUserBrandAccess, out oDummy, false))
@@ -825,7 +825,7 @@ namespace WeltaRia.ClientApplication
 					//Queue the missing dependencies based on brands
 					oMissingDependencies = CheckMissingPKDependencies(oConfigurator.ConfiguratorID, oConfigurator.PKVersion, ref bAllowAutoDownload, Brands, RespectUserBrandAccess);
 
-					foreach (ZALDETIA.CommonLibrary.Brands.PKBrandDependencies oDepends in oMissingDependencies)
+					foreach (ZALDETIA.AutoloaderLib.PKBrandDependencies oDepends in oMissingDependencies)
 					{
 						PKDownloadInfo oItem = new PKDownloadInfo();
 						oItem.PKNumber = oDepends.PKVersion;

@@ -40,7 +40,7 @@ namespace WeltaRia.ClientApplication
                 {
                     // Dirty means the local copy has changes not yet on the server, which decides
                     // whether the user must be asked before the copy is overwritten.
-                    bool isQuoteDirty = (AppObject.LocalDataAccess.GetQuoteDirtyBit(gQuoteID) == (int)DirtyFlag.Dirty);
+                    bool isQuoteDirty = (AppObject.LocalDataAccess.GetQuoteDirtyBit(gQuoteID) == (int)LocalQuoteDirtyBit.Dirty);
 
                     // With skipUIForNonDirtyQuotes set, a clean local copy is imported with no
                     // prompt; a dirty one always gets the dialog so local changes are not lost
@@ -101,7 +101,7 @@ namespace WeltaRia.ClientApplication
 
                         // Recorded only on the dialog path; the prefix tells the performance
                         // record which choice was taken.
-                        AppObject.InsertPerformanceRecordOperationTotals(OperationType.OpenQuote, true, prefix: prefix);
+                        AppObject.InsertPerformanceRecordOperationTotals(OperationType.OpenQuote, true, ConfiguratorTypes.None, null, false, prefix);
                     }
                     else
                     {
@@ -141,7 +141,7 @@ namespace WeltaRia.ClientApplication
                             ZALDETIABox.Show("This quote is missing line item information.  Please re-import the quote by right-clicking on it in the project tree and choosing Download From Server -> Force Download of All Lines", Strings.Error);
                         }
                     }
-                    else if (rc == ReturnCodes.QuoteBeingAccessed)
+                    else if (rc == ReturnCodes.QuoteLocked)
                     {
                         // A server lock only stops the comparison, so the local copy still opens
                         // after the warning.

@@ -268,195 +268,14 @@ namespace WeltaRia.ClientApplication
 		private string m_sHtmlTitleBarPath, m_sStartUrl;
 		private string sAppPath;
 
-		public Form1()
-		{
-			StatisticsManager.SetupMainForm(this);
-            //
-            // Required for Windows Form Designer support
-            //
-            InitializeComponent();
-			// Sized from splitter1 after InitializeComponent has placed it, so the contact panel
-			// takes half the height above the splitter; the 13 pixels of extra width leave room
-			// beside contactUserControl1.
-			panelContactUserControl.Size = new Size( contactUserControl1.Width + 13,
-						(int)(this.splitter1.Location.Y / 2));
-
-			// AppObject must be created and set up before Form1_Load, which reads the host
-			// application name, user name and connection strings from it.
-			this.AppObject = new ZALDETIA.ApplicationObject.clsApplicationObject();
-			this.AppObject.Setup();
-			this.m_bOpenFromOrderHoldForm = false;
-			// Both settings are read once here. A title bar path that is null or empty is skipped,
-			// and so is a path to a file that does not exist, so wb1 stays blank.
-			this.m_sHtmlTitleBarPath = AutoloaderCenterpointLib.QuotingAppSettingsFactory.QuotingAppSettings.TitleBarHtmlDisplayPath;
-			this.m_sStartUrl = AutoloaderCenterpointLib.QuotingAppSettingsFactory.QuotingAppSettings.StartUrl;
-			if (string.IsNullOrEmpty(this.m_sHtmlTitleBarPath) == false)
-			{
-				if (File.Exists(this.m_sHtmlTitleBarPath) == true)
-				{
-					try
-					{
-						// A navigation failure is only logged, so a bad title bar page never stops
-						// the main window from opening.
-						this.wb1.Navigate(this.m_sHtmlTitleBarPath);
-					}
-					catch (Exception webbrowserNavigate)
-					{
-						Logger.LogError(LocalizableString.GetString(LocalizableString.ResourceKey.QuoteMainForm_WebBrowserNavigationError), this.GetType().ToString(), webbrowserNavigate, new object[] { this.m_sHtmlTitleBarPath });
-					}
-				}
-
-			}
-
-			CenterpointUIEndpoint.Initialize();
-
-			this.hpHelpProvider = new System.Windows.Forms.HelpProvider();
-
-			// Path.GetDirectoryName returns no trailing separator in most cases, so one backslash
-			// is added. The check below removes one character when the result ends in two
-			// backslashes, as a drive root like "C:\" would.
-			this.sAppPath = (System.IO.Path.GetDirectoryName(Application.ExecutablePath) + "\\");
-			if (this.sAppPath.EndsWith(@"\\"))
-				this.sAppPath = this.sAppPath.Remove(this.sAppPath.Length - 1, 1);
-
-			// The thread manager is created last in the constructor, after the rest of the form
-			// state is set up.
-			this.InitThreadDelegates();
-		}
-
 		private void InitThreadDelegates()
 		{
-			this.th = new WeltaRia.ThreadManager.ThreadManager();
+			this.th = new WeltaRia.ThreadManager.ThreadManager(this.AppObject, this.m_oProgrammingPoints);
 		}
 
-
-        /// <summary>
-        /// When the renderer changes, the quote header control is re-added to the first panel and
-        /// the opportunity tool is reset so their sizes are worked out again.
-        /// </summary>
-        private void _ToolStripManager_RendererChanged(object sender, EventArgs e)
-        {
-            // Reapply the toolbar and panel sizine adjustments.
-            this.scProjectAndContact.Panel1.Controls.Add(this.m_oQuoteHeaderControl2);
-            this.ResetOpportunityTool(true);
-        }
-
-		/// <summary>
-		/// If the timing and behavior is correct, it will setup visibility for lead time pending approval
-		/// </summary>
-		private void SetLeadTimeForHostedAppVisibility()
-		{
-			
-            // Lead Time starts from the role check. Engineering, Create Template and Certify start
-            // hidden, and the hosted application name below decides which of them to show.
-            this.toolBarButtonLeadTime.Visible = RoleBasedSecurity.IncludeOzSecurity(Security.MessageDispositions.DispositionContent);
-			this.toolBarButtonEngineering.Visible = this.toolBarButtonCreateTemplate.Visible = this.toolBarButtonCertify.Visible = false;
-			this.sCertifyName = AppObject.HostedApplicationName;
-
-			// An empty hosted application name means a standalone session. Only then can Create
-			// Template appear, and only for users with the CREATE_MASTER_QUOTES group right.
-			if ((this.sCertifyName.Length == 0) && ((GroupManagement.HasGroupRight(AppObject.CurrentUserName, AppObject.CurrentDBConnectionString, AppObject.CenterpointDBConnectionString,
-				HelperClasses.clsApplicationRights.Rights.CREATE_MASTER_QUOTES))))
-			{
-				this.toolBarButtonCreateTemplate.Visible = true;
-			}
-			else if (this.sCertifyName.Length > 0)
-			{
-				// In a hosted session, bLeadTimeVisible is cleared before the host-specific
-				// buttons are set.
-				this.bLeadTimeVisible = false;
-				if (PricingLibrary.HOST_APP_CERTIFY == this.sCertifyName)
-				{
-					// CERTIFYING WITH PULL ENGINEERING SHOULD ONLY BE ENABLED
-					//CERTS_TO_PENNSYLVANIA WAS MADE ESPECIALLY FOR THIS. 
-					if (GroupManagement.HasGroupRight(this.AppObject.CurrentUserName, this.AppObject.CurrentDBConnectionString, this.AppObject.CenterpointDBConnectionString, "CERTS_TO_PENNSYLVANIA"))
-					{
-						// With the CERTS_TO_PENNSYLVANIA right, Engineering is shown but disabled
-						// next to Certify, so certifying goes through pull engineering.
-						this.toolBarButtonCertify.Visible = true;
-						this.toolBarButtonEngineering.Visible = true;
-						this.toolBarButtonEngineering.Enabled = false;
-					}
-					else
-					{
-						// ParadigmPlus needs a Certify button so mfg. can certify quotes from 
-						// their own authority without going through the whole Engineering process
-						this.toolBarButtonCertify.Visible = true;
-					}
-				}
-				else if (PricingLibrary.HOST_APP_ENGINEERING == this.sCertifyName)
-				{
-					// The engineering host always shows and enables Lead Time, whatever the role
-					// check above gave, and shows Certify disabled.
-					this.toolBarButtonLeadTime.Visible = true;
-					this.toolBarButtonEngineering.Visible = false;
-					this.toolBarButtonCertify.Visible = true;
-					this.toolBarButtonCertify.Enabled = false;
-					this.toolBarButtonLeadTime.Enabled = true;
-				}
-			}
-		}
 
 		private void _StartBackgroundTasks()
 		{
-		}
-		/// <summary>
-		/// Plug-in programs are added to the Developer Tools menu or to the toolbar. A leading "*"
-		/// on a path sends that program to the toolbar, and the "*" is stripped before the path is
-		/// used.
-		/// </summary>
-		private void  LoadPlugins()
-		{
-			//this one forms
-			FormFactory.AddMoreIncludesToKit(AppPreferences.AppPath + @"\PluginForms.dll");
-            // The plug-in DLLs are registered before FireOnApplicationStartup, so startup
-            // programming points can come from PluginProgrammingPoints.dll.
-            ProgrammingPointFactory.AddMoreIncludesToKit(AppPreferences.AppPath + @"\PluginProgrammingPoints.dll");
-
-            ApplicationVersionInfo appVersionInfo = ProductVersionFactory.GetProductVersion (AppObject);
-            this.m_oProgrammingPoints.FireOnApplicationStartup(appVersionInfo);
-
-            // Item names start at program10002 and go up by one per plug-in, in list order. For
-            // example, the third entry is named program10004.
-            int index = 10002;
-            List<string> pluginProgPts = AppPreferences.PluginPrograms;
-            for (int i = 0; i < pluginProgPts.Count; i++)
-			{
-				bool inProgramsMenu = true;
-				string path  = pluginProgPts[i];
-				if (path.StartsWith("*"))
-				{
-					inProgramsMenu = false;
-					path = path.Substring(1);
-				}
-				ToolStripItem item = new ToolStripMenuItem();
-				item.Name = "program" + index.ToString();
-				item.Text = PathToolConfiguration.GetShortNameOfPath(this, Path.GetFileName(path));
-				item.Tag = path;
-                // A single "&" in a ToolStrip tooltip would be taken as a mnemonic marker, so it
-                // is doubled to show literally.
-                item.ToolTipText = Path.GetFileName(path).Replace("&", "&&");
-                item.Image = PathToolConfiguration.GetImageOfPath(path);
-               
-                if (inProgramsMenu)
-				{
-					// Inserting at index 0 each time reverses the list order in the menu: the last
-					// plug-in appears at the top.
-					this.mnuDeveloperTools.DropDownItems.Insert(0, item);
-					this.mnuDeveloperTools.Enabled = true;
-				}
-				else
-				{
-					this.toolBar1.Items.Add(item);
-                    Size iconSize = this.toolBar1.ImageScalingSize;
-                    // Each toolbar plug-in makes the toolbar icon size 5 pixels larger, and this
-                    // adds up. For example, two toolbar plug-ins grow 16x16 to 26x26.
-                    this.toolBar1.ImageScalingSize = new Size(iconSize.Width + 5, iconSize.Height + 5); // Make the icon size slightly larger, as we need to check the gifs
-				}
-				// This runs for every plug-in item, whether it went to the menu or to the toolbar.
-				this.applyPathToolMenu(item);
-				index++;
-			}
 		}
 		#endregion
 		#endregion
@@ -600,31 +419,6 @@ namespace WeltaRia.ClientApplication
         {
             this.m_bShuttingDownVendor = true;
         }
-        private void RefreshMenusForVendorShutdown(object sender, SubscribeServerEventArgs eventArgs)
-        {
-            // If we are shutting down, don't do anything
-            if (this.m_oVendorHost.VendorServiceHost == null || this.m_oVendorHost.VendorServiceHost.State == CommunicationState.Closed ||
-            this.m_oVendorHost.VendorServiceHost.State == CommunicationState.Closing || this.m_bShuttingDownVendor)
-            {
-                return;
-            }
-        
-            try
-            {
-                if (eventArgs != null)
-                {
-                    // Server events may arrive off the UI thread, so the menu change is marshalled
-                    // through Invoke. Any failure here is ignored.
-                    this.Invoke((MethodInvoker)delegate
-                    {
-                        this.userSettingsToolStripMenuItemVendorUserSettings.Enabled = eventArgs.ServerRunning;
-                    });
-                }
-            }
-            catch
-            {
-            }
-        }
 		#endregion
 
 		#region CopyQuote Event Subscription Handler
@@ -649,38 +443,6 @@ namespace WeltaRia.ClientApplication
 		#region Helper Method
 		#region Switch the quote information
 
-		/// <summary>
-		/// Set conect to the manfacture
-		/// </summary>
-		/// <returns>
-		/// True - it able to connect to the manfacture
-		/// False - it not able to connect to the manfacture
-		/// </returns>
-		private bool SetUpConnectionForManufacturer()
-		{
-			// The result is false when the current quote has no dealer. In that case oDataAccess
-			// is left unchanged.
-			bool result = false;
-			// Check is this quote has a manufacturer.
-            WeltaRia.Dealer.ClsDealer oDealer = (WeltaRia.Dealer.ClsDealer)this.m_oCQ[gcoQuote.QuoteKey].CurrentDealer;
-            if (oDealer != null)
-            {
-                // When the dealer's database is the Centerpoint database, the default data access
-                // is used. Any other database gets a vendor data access built from the dealer's
-                // connection string.
-                if (PricingLibrary.AreSameDatabases(this.AppObject.CenterpointDBConnectionString, oDealer.DBConnectString))
-                {
-                    oDataAccess = DataAccessFactory.CreateDataAccess();
-                }
-                else
-                {
-                    oDataAccess = DataAccessFactory.CreateVendorDataAccess(oDealer.DBConnectString);
-                }
-                result = true;
-            }
-            return result;
-		}
-
 		
 		#endregion
 		#endregion
@@ -692,43 +454,6 @@ namespace WeltaRia.ClientApplication
 		#endregion
 		#region PPQ-Functions (Moved)
 
-		/**********************************************************************************
-		 * This code was moved to clsApplicationObject (in AppObject)                     *
-		 * However this function is used in other places that we would have had to        *
-		 * change all the calling functions to use AppObject.FunctionName. TO simplify    *
-		 * the code changes, function shells have stubbed out here to pass control to     *
-		 * the new functions in AppObject.  These stubs should be removed once the rest   *
-		 * of the application is modified to call AppObject.procedure as required.        *
-		 *********************************************************************************/
-		private bool GetConnectStrings()
-		{
-			return AppObject.GetConnectStrings();
-		}
-		private int StartProcess(string sProcessName, string sArguments)
-		{
-			return AppObject.StartProcess(sProcessName, sArguments);
-		}
-		private string GetLastPackMasterCommand(string sCmd)
-		{
-			return AppObject.GetLastPackMasterCommand(sCmd);
-		}
-		private string GetMFGDataAccessConnString(string sDatabaseServer, string sDataSource)
-		{
-			return AppObject.GetMFGDataAccessConnString(sDatabaseServer, sDataSource);
-		}
-		private bool AreSameDatabases(string sConnectString1, string sConnectString2)
-		{
-			return PricingLibrary.AreSameDatabases(sConnectString1, sConnectString2);
-		}
-		private bool AreSameDatabases(string sDataSource1, CenterpointDataAccess.CenterpointDataAccess.DatabaseFlavor eFlavor1,
-			string sDataSource2, CenterpointDataAccess.CenterpointDataAccess.DatabaseFlavor eFlavor2)
-		{
-			return PricingLibrary.AreSameDatabases(sDataSource1, eFlavor1, sDataSource2, eFlavor2);
-		}
-		private string GetConnectString(ZALDETIA.DataObjects.clsDataObject DB)
-		{
-			return AppObject.GetConnectString(DB);
-		}
         #region Public Methods (For Other Forms/Launcher Interface)
         #region Not Implemented
 
@@ -737,48 +462,6 @@ namespace WeltaRia.ClientApplication
         #endregion
         #endregion
         #endregion
-        private void createAppsForOperationsJobsToolStripMenuItem_Click(object sender, EventArgs e)
-        {
-            try
-            {
-                clsClientData objClientData = new clsClientData(AppObject);
-                string sMsg;
-                // Launching needs the OPERATIONS_CONSOLE group right and a successful connection
-                // test to the orders server. A failed test shows the server's message and stops.
-                if (GroupManagement.HasGroupRight(GetUserName((object)AppObject), objClientData.GetConnectString(), AppObject.OrdersCenterpointConnectString, "OPERATIONS_CONSOLE"))
-                {
-                    IClientProcessManager fpm = ClientProcessManager.GetNewManager(this.AppObject.OrdersCenterpointConnectString);
-                    if (false == fpm.TestConnectionToServer(out sMsg))
-                    {
-                        MessageBox.Show(sMsg, LocalizableString.GetString(LocalizableString.ResourceKey.CommonCaption_Error));
-                        return;
-                    }
-                    else
-                    {
-                        // Load OPerations Console Project
-                        ApplicationAssistance.StartForm("CenterPoint_Report_Distribution.exe", System.IO.Path.GetDirectoryName(System.Windows.Forms.Application.ExecutablePath));
-                    }
-                }
-                else
-                {
-                    // A user without the right gets a message naming them. The user record is
-                    // looked up by putting GetUserName into FirstName before Get.
-                    ClsUser oUser = new ClsUser(this.AppObject.CurrentDBConnectionString);
-                    oUser.FirstName = this.GetUserName();
-                    oUser.Get();
-                    MessageBox.Show(string.Format(LocalizableString.GetString(LocalizableString.ResourceKey.MainWindow_CannotLaunchAppNoAccess),
-                        oUser.FirstName, oUser.LastName), LocalizableString.GetString(LocalizableString.ResourceKey.CommonCaption_Error));
-                }
-            }
-            catch (Exception ex)
-            {
-                // Launch errors are logged with the console name and are not shown to the user.
-                Logger.LogError(LocalizableString.GetString(LocalizableString.ResourceKey.MainWindow_CannotLaunchApp), this.GetType().ToString(),
-                    ex, new Object[] { "Report Distribution Console" });
-                this.Cursor = Cursors.AppStarting;
-            }
-            this.Cursor = Cursors.AppStarting;
-        }
         #endregion
 
 

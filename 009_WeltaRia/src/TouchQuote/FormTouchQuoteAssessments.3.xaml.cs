@@ -612,13 +612,13 @@ namespace WeltaRia.TouchQuote {
                     }
                     break;
                 case QuoteTileQuoteActions.Forms:
-                    await DoReportForQuote( oQuote );
+                    await PrintQuoteAssessment( oQuote );
                     break;
                 case QuoteTileQuoteActions.Copy:
                     await DoCopy( ctlQuotes.Project, oQuote );
                     break;
                 case QuoteTileQuoteActions.Submit:
-                    await HandleSubmitOrderAsync( ViewModel );
+                    await ShowConfirmOrderStandardTdrForm( ViewModel );
                     break;
                 case QuoteTileQuoteActions.StarterQuote:
                     await DoEditQuoteLevelInfoAsync( oQuote, oRelationship, EditQuoteContext.StarterQuote, null );

@@ -142,9 +142,9 @@ namespace WeltaRia.TouchQuote
             listQuoteIds.Add(Quote.ClientID);
             System.Drawing.Icon SelectedIcon = AppObject.AppConfig.ApplicationIconActual;
             List<ActiveReport> oActiveReports = new List<ActiveReport>();
-            foreach (ActiveReport oActiveReport in CenterpointUI.PrintQuoteReport.GetAvailableCenterpointReports(false, m_oProgrammingPoints, Quote, AppObject, new List<Guid>() { Quote.ClientID }))
+            foreach (ActiveReport oAvailableReport in CenterpointUI.PrintQuoteReport.GetAvailableCenterpointReports(false, m_oProgrammingPoints, Quote, AppObject, new List<Guid>() { Quote.ClientID }))
             {
-                oActiveReports.Add(oActiveReport);
+                oActiveReports.Add(oAvailableReport);
             }
             List<QuoteAttachmentBase> availableSignedDocuments = this.LoadAvailableSignedDocuments(Quote);
             ReportOptions oReportOptions = null;

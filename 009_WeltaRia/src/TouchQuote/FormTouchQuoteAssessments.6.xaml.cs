@@ -99,7 +99,7 @@ namespace WeltaRia.TouchQuote
                 var strMessage = string.Format(CenterpointResources.Strings.ThisQuoteIsMissingRequiredDataItMustBeOrderedFrom,
                                      AppObject.AppConfig.SystemNameRetailQuoteSingular,
                                      AppObject.AppConfig.ApplicationName);
-                await ShowMessageBoxAsync(new InvalidQuoteMessage(oValidQuoteResult, strMessage));
+                await ShowMessageBoxAsync(new InvalidQuoteMessage(oValidQuoteResult, strMessage, ErrorTypes.ErrorOK, false));
             }
 
             if (!oValidQuoteResult.IsValid)
@@ -191,8 +191,8 @@ namespace WeltaRia.TouchQuote
                 }
                 // The error and dirty flags are cleared for this quote even if the order returned
                 // no ID or a save failed.
-                base.AppObject.LocalDataAccess.ClearQuoteError(quoteToCreate.QuotationID);
-                base.AppObject.LocalDataAccess.UpdateQuoteDirtyBit(quoteToCreate.QuotationID, LocalQuoteDirtyBit.NotDirty);
+                AppObject.LocalDataAccess.ClearQuoteError(quoteToCreate.QuotationID);
+                AppObject.LocalDataAccess.UpdateQuoteDirtyBit(quoteToCreate.QuotationID, LocalQuoteDirtyBit.NotDirty);
             }
 
             // Runs after every path that gets this far, including a failed workflow start, so the

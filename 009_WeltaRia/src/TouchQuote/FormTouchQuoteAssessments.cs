@@ -566,12 +566,17 @@ namespace WeltaRia.TouchQuote
                     // through Invoke because it touches WPF controls.
                     var results = await System.Threading.Tasks.Task.Run(() =>
                     {
-                        var res = ProgrammingPoints.GetGlobalChangesResults(AppObject, m_oQuote, oAdditionalLinesToApply, oUserChanges, 0,
-                            (index, totalLines, lineNumber) =>
+                        // The assessment's cross-line changes go through 233's global changes workflow (as
+                        // AdditionalLinesGCs does), restricted to the checked lines, so no line selection is asked.
+                        GCNewWorkFlow oGC = new GCNewWorkFlow();
+                        oGC.Initialize(m_oQuote, m_oProgrammingPoints, AppObject);
+                        var res = oGC.GlobalChangesAfterEditWorkflowForAssessment(oEditedLIM, oUserChanges.GetSuggestedChanges(UserConfigurationChangeWorkflows.Assessments),
+                            oAdditionalLinesToApply, GetCallConfigurator(IntPtr.Zero, m_oQuote), out changedLIMs,
+                            (index, totalLines, lineNumber, state) =>
                             {
-                                this.Invoke(new Action(() => UpdateApplyGlobalChangeThreadedDialog(index, totalLines, lineNumber, sitedControl)));
+                                Dispatcher.Invoke(new Action(() => UpdateApplyGlobalChangeThreadedDialog(index, totalLines, lineNumber, sitedControl)));
                             },
-                            true, out changedLIMs);
+                            sitedControl, CustomerDiscount);
                         return res;
                     });
 

@@ -13,6 +13,7 @@ namespace WeltaRia.TouchQuote
         Forms,
         Remove,
         Discount,
-        StarterQuote
+        StarterQuote,
+        ShowQuoteDetails
     }
 }

@@ -109,6 +109,8 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 		// Named by 009 (Form1).
 		SaveQuote = QuoteSave, ApplicationCloseTime = 10067, CPEntireLogin, CopyQuote, CopyTime, FaxReport, ImportQuote, Order, ParadigmConnectToRemoteDatabase, TimeBetweenLoginCompletionAndMainScreen,
 		// Named by 009 (WeltaRia.ClientApplication).
-		Copy = 10175
+		Copy = 10175,
+		// Named by 009 (Form1.26, Form1.34).
+		CreateAlternateBeforeClone = 10176, CreateAlternate = 10177, OrderPKRules = 10178
 	}
 }

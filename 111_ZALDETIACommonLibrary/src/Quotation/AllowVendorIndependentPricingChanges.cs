@@ -17,6 +17,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 009 (WeltaRia.ClientApplication).
         Standard = 7,
         // Named by 009 (Form1).
-        CompanyPreferenceDriven = 8, EnterPricing, ShowAll, Yes_AllowManufacturerToChangeAllVendorPrices
+        CompanyPreferenceDriven = 8, EnterPricing, ShowAll, Yes_AllowManufacturerToChangeAllVendorPrices,
+        // Named by 009 (Form1.26).
+        IntegratedAltsOnly = 12
     }
 }

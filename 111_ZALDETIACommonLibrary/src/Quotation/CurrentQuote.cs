@@ -12,6 +12,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		public OpenedLockStatus eOpenedLockStatus;
 		public clsQuotation ParentQuote;
 		public bool QuoteOpenAsDirty;
+		/// <summary>
+		/// The PO number the quote had when it was opened: booking puts it back when the PO number entered since is a
+		/// duplicate (009 Form1). Nothing fills it yet, so the duplicate is cleared.
+		/// </summary>
+		public string txtOriginalPONumber;
 	}
 
 	/// <summary>

@@ -81,6 +81,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         WorkflowTaskSet = 125, WorkflowUpdate,
         // Named by 219 (the workflow screens).
-        CreateAdHocTask = 127, Workflow = 128
+        CreateAdHocTask = 127, Workflow = 128,
+        // Named by 194 (ResourceScheduling's quote notes).
+        NotesChanged = 129
 	}
 }

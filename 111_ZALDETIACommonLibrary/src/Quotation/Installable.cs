@@ -26,6 +26,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Install = 14,
 		// Named by 009 (Form1).
 		AsCredit = 15, SeparatePrice, SubItem,
-		Yes
+		Yes,
+		// Named by 194 (ResourceScheduling's service detail: install lines apart from installable ones).
+		Choice = 19
 	}
 }

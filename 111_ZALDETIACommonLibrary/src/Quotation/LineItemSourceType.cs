@@ -6,6 +6,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		SetupCharge,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
 		InventoryParts = 2, ProjectStock,
-		CIMDealer
+		CIMDealer,
+		// Named by 232 (a line from outside the quote: its row shows no number or expander).
+		External
 	}
 }

@@ -26,6 +26,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 009 (Form1).
 		QuoteClean = Clean, QuoteNotDirty = Clean, Clear = 11, CreateNew, DB_UNCLEANED, Quote, QuoteHeaderChangedOnServer, Updated, downloadNeeded, uploadNeeded,
 		// Named by 009 (WeltaRia.ClientApplication).
-		CacheQuoteFailed = 42, NotDirty = None
+		CacheQuoteFailed = 42, NotDirty = None,
+		// Named by 009 (Form1.26).
+		DeleteSave = 43, Save = 44
 	} 
 }

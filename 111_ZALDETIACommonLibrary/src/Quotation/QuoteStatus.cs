@@ -167,6 +167,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 009 (Form1): a status of its own beside PendingOrder (Form1.24 switches on both).
         pendingOrder,
         EngineeringWait,
-        InProgress
+        InProgress,
+        // Named by 006 (special order screens: direct entry while the ordered quote is in engineering).
+        EngineeringOnOrder
 	}
 }

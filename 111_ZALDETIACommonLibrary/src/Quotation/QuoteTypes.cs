@@ -18,6 +18,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 078 (CenterpointQuoteControls).
         TwoStepPO = 12,
         // Named by 009 (WeltaRia.ClientApplication).
-        SalesOrder = 13
+        SalesOrder = 13,
+        // Named by 232 (pricing worksheet).
+        StandardToConvert = 14
     }
 }

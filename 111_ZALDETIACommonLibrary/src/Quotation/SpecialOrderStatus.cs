@@ -27,6 +27,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 009 (special order list, mass change, line copy).
 		SPECIALORDERERROR = Error, SPECIALORDERFINISHED = Finished, Quoting_Complete = 17, Final_Canceled, Canceled, NotApplicable,
 		// Named by 006 (special order screens).
-		NotSet = None
+		NotSet = None,
+		// Named by 006 (a cancelled special order sent back to the queue).
+		STATUS_REQUEUED = 21
 	}
 }

@@ -53,20 +53,20 @@ namespace ReportViewer
 
 			switch (pArgs.Action)
 			{
-				case Actions.ExportPDF:
+				case Actions.Export:
 
 					ReportHelper.RunAndExportReport(pArgs.ExportType, pArgs.QuoteXmlPath, pArgs.ReportSourceIsFile,
 						oActiveReportXML, pArgs.RecordsetPattern, oAllReports, pArgs.DestinationFileName,
 						pArgs.LayoutType, pArgs.ScriptReferences, pArgs.ActiveReportsTimeOut);
 					break;
-				case Actions.PrintSilently:
+				case Actions.Print:
 				    
 					// Filled in by reference from the print run and becomes the only value in the
 					// result file for this action.
 					int oPageCount = 0;
 					ReportHelper.RunAndPrintReport(pArgs.QuoteXmlPath, pArgs.ReportSourceIsFile,
 						oActiveReportXML, pArgs.RecordsetPattern, oAllReports, pArgs.LayoutType,
-						pArgs.ScriptReferences, pArgs.ShowPrintDialog, pArgs.ActiveReportsTimeOut, ref oPageCount);
+						pArgs.ScriptReferences, pArgs.ShowPrintDialog, pArgs.ActiveReportsTimeOut, out oPageCount);
 
 					ReportViewerResults oResults = new ReportViewerResults()
                     {
@@ -74,7 +74,7 @@ namespace ReportViewer
                     };
 					oResults.SaveXml(pArgs.ResultPath);
 					break;
-				case Actions.DisplayAndPrint:
+				case Actions.Display:
 					using (Invoice oInvoice = new Invoice())
 					{
 						System.Windows.Forms.ApplicationContext app = new ApplicationContext();

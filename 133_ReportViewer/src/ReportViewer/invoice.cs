@@ -6,10 +6,14 @@ using System.Drawing.Printing;
 using System.IO;
 using System.Windows.Forms;
 
+using WeltaRia.ProgrammingPoints;
 using ZALDETIA.ActiveReports;
+using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
+using ZALDETIA.CommonLibrary.UI;
 using ZALDETIA.Errorhandler;
+using ZALDETIA.IReportInterface;
 using ZALDETIA.Reporting;
 
 namespace ReportViewer
@@ -17,7 +21,7 @@ namespace ReportViewer
 	/// <summary>
 	/// Summary description for invoice.
 	/// </summary>
-	public class Invoice : System.Windows.Forms.Form
+	public class Invoice : System.Windows.Forms.Form, IReportViewerInterface
 	{
 		#region Data Members
 		private Point m_pFormLocation;
@@ -30,6 +34,7 @@ namespace ReportViewer
 		private bool					m_bInTabletMode	= false;
 		private TabletReportViewerAction m_eOriginalTabletModeAction;
 		private ReportViewerArgs m_oArgs;
+		private ActiveReportLayoutType m_eLayoutType;
 		#endregion
 
 		#region Controls
@@ -58,6 +63,8 @@ namespace ReportViewer
 
 		#region Events
 		public event EventHandler InvoiceClosing;
+		public event EventHandler FaxInvoice;
+		public event SaveQuoteHandler SaveQuote;
 		#endregion
 
 		#region Properties
@@ -65,7 +72,12 @@ namespace ReportViewer
 		{
 			get
 			{
-				return this.m_oActiveReport.LayoutType;
+				// Before a report is generated, the type the caller set.
+				return this.m_oActiveReport != null ? this.m_oActiveReport.LayoutType : this.m_eLayoutType;
+			}
+			set
+			{
+				this.m_eLayoutType = value;
 			}
 		}
 
@@ -98,6 +110,19 @@ namespace ReportViewer
 		public string PDFLocation { get; set; }
 
 		public List<SignedDocumentSignature> Signatures { get; set; }
+
+		// What the quoting client tells the viewer when it shows the form in its own process.
+		public string DataPath { get; set; }
+		public string ReportName { get; set; }
+		public string XMLDefinition { get; set; }
+		public string RecordSetPattern { get; set; }
+		public List<ScriptReference> ScriptReferences { get; set; }
+		public ActiveReportList AllActiveReports { get; set; }
+		public Guid ID { get; set; }
+		public string QuoteNumber { get; set; }
+		public clsQuotation Quote { get; set; }
+		public bool FaxReportOnly { get; set; }
+		public bool QuoteIsReadOnly { get; set; }
 		#endregion
 		#region "Constructor"
 		public Invoice()
@@ -188,6 +213,36 @@ namespace ReportViewer
 			// TabletModeAction. Invoice_Closing depends on it, so TabletModeAction must be set
 			// before Initialize is called.
 			this.m_eOriginalTabletModeAction = this.TabletModeAction;
+		}
+
+		/// <summary>
+		/// Entry point when the quoting client shows the form in its own process: the same arguments the viewer
+		/// program gets from it (see ReportViewerOutOfProcess.DisplayReport), so InTabletMode, TabletModeAction,
+		/// QuoteIsReadOnly and QuoteNumber are set before this is called.
+		/// </summary>
+		public void Initialize(clsApplicationObject AppObject, clsQuotation Quote, AProgrammingPoints ProgrammingPoints)
+		{
+			this.Quote = Quote;
+
+			ReportViewerArgs args = ReportOutOfProcessLogic.InitializeOutOfProcessArguments(AppObject, Quote, ProgrammingPoints);
+			// Until a size is given (FormSize), the form keeps its own bounds.
+			Rectangle bounds = this.FormSize.IsEmpty ? this.Bounds : new Rectangle(this.FormLocation, this.FormSize);
+			args.LocationX = bounds.X;
+			args.LocationY = bounds.Y;
+			args.Width = bounds.Width;
+			args.Height = bounds.Height;
+			args.InTabletMode = this.InTabletMode;
+			args.TabletModeAction = this.TabletModeAction;
+			args.QuoteIsReadOnly = this.QuoteIsReadOnly;
+			args.QuoteNumber = this.QuoteNumber;
+			args.QuoteName = (Quote != null) ? Quote.QuotationName : string.Empty;
+			args.CustomerName = (Quote != null && Quote.clientinfo != null) ? Quote.clientinfo.JobName : string.Empty;
+			args.UserName = (AppObject != null && AppObject.User != null) ? AppObject.User.UserFullName : string.Empty;
+			args.SignatureWidth = AppObject != null ? AppObject.AppConfig.TouchQuoteSignatureWidth : -1;
+			args.SignatureHeight = AppObject != null ? AppObject.AppConfig.TouchQuoteSignatureHeight : -1;
+			args.ActiveReportsTimeOut = AppObject != null ? AppObject.AppConfig.ActiveReportsTimeout : (int?)null;
+
+			this.Initialize(args);
 		}
 
 		#region"Dispose"
@@ -457,10 +512,15 @@ namespace ReportViewer
 		#endregion
 		#endregion 
 		#region Functions
-		public void DisplayReport(string Path, string ReportName, string XMLDefinition, string RecordSetPattern, 
+		public bool DisplayReport(string Path, string ReportName, string XMLDefinition, string RecordSetPattern, 
             ActiveReportList AllActiveReports, ActiveReportLayoutType LayoutType, List<ScriptReference> ScriptReferences)
 		{
-            this.DoReport(Path, ReportName, XMLDefinition, RecordSetPattern, AllActiveReports, LayoutType, ScriptReferences, false, true);
+            return this.DoReport(Path, ReportName, XMLDefinition, RecordSetPattern, AllActiveReports, LayoutType, ScriptReferences, false, true);
+		}
+
+		public void DisplayReport(ActiveReportWrapper activeReport)
+		{
+			this.DoReport(activeReport, false, true);
 		}
 
 		/// <summary>

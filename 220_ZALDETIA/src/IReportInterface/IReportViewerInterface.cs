@@ -30,13 +30,13 @@ namespace ZALDETIA.IReportInterface {
       bool ReportExported { get; }
       bool ReportViewed { get; }
       int PageCount { get; }
-      string DataPath { get; }
-      string ReportName { get; }
-      string XMLDefinition { get; }
-      string RecordSetPattern { get; }
-      ActiveReportLayoutType LayoutType { get; }
-      List<ScriptReference> ScriptReferences { get; }
-      ActiveReportList AllActiveReports { get; }
+      string DataPath { get; set; }
+      string ReportName { get; set; }
+      string XMLDefinition { get; set; }
+      string RecordSetPattern { get; set; }
+      ActiveReportLayoutType LayoutType { get; set; }
+      List<ScriptReference> ScriptReferences { get; set; }
+      ActiveReportList AllActiveReports { get; set; }
       Guid ID { get; set; }
       string QuoteNumber { get; set; }
       clsQuotation Quote { get; set; }

@@ -30,6 +30,8 @@ namespace ZALDETIA.Reporting {
         // Named by 009 (WeltaRia.ClientApplication).
         CloseWasPressed = 8, guiElectronicFormsCapture = 9, guiShowPrintPreview = 10,
         // Named by 009 (Form1).
-        ManageSignatures = 11
+        ManageSignatures = 11,
+        // Named by 133 (ReportViewer's Invoice: signatures captured, the PDF goes to the signature capture app).
+        ExportToSignatureCaptureApp = 12
     }
 }

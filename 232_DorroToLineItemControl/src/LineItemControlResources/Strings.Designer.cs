@@ -1,4 +1,4 @@
-namespace LineItemControlResources {
+namespace DorroTo.LineItemControl.LineItemControlResources {
     using System;
     
     

@@ -1,15 +1,21 @@
 // GlobalChangesStatic: missing from the first commit; written from its callers (GCNewWorkFlow, GlobalChangeStatusWPF):
 // applies the chosen global changes to one line item master through the configurator and hands back what the call
-// reported, which GlobalChangesHelper.DetermineGlobalChangesToSpecificLineOutput turns into the line's messages.
+// reported, which GlobalChangesHelper.DetermineGlobalChangesToSpecificLineOutput turns into the line's messages. The quote
+// window's global changes (078) and series changes (SeriesChangesStatic) start here too: which configurator's changes,
+// then the changes form and the status window that applies them, as SeriesChangesStatic.RunSeriesChanges does for series.
 using System;
 using System.Collections;
 using System.Collections.Generic;
 using System.ComponentModel;
+using System.Drawing;
+using System.Windows.Forms;
 using System.Windows.Threading;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CallOldParadigm;
+using ZALDETIA.CenterpointUI;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
+using ZALDETIA.HelperClasses;
 using WeltaRia;
 using WeltaRia.ProgrammingPoints;
 
@@ -17,6 +23,122 @@ namespace ZALDETIA.GlobalChanges
 {
     public static class GlobalChangesStatic
     {
+        /// <summary>
+        /// Runs global changes on the quote (find and replace, or the changes form; productChange: the product questions).
+        /// The BeforeGlobalChanges programming point may stop it. The user picks the configurator whose changes to make
+        /// and the changes and lines; the status window applies them. A stored answer to keeping overridden prices skips
+        /// that question. On success (not for an alternate) the quote is repriced and renumbered after the changed lines;
+        /// AfterGlobalChanges runs when the status window was accepted, and a false from it is a failure.
+        /// affectedLineItemMasters: the lines changed; null when nothing ran.
+        /// </summary>
+        public static bool RunGlobalChanges(bool forAlternate, bool findAndReplace, bool productChange, out List<Guid> affectedLineItemMasters,
+            bool doUpdateLinesLogic, AProgrammingPoints programmingPoints, clsQuotation quote, clsApplicationObject appObject, Icon formIcon,
+            Control parentControl, bool isQuoteView, ApplicationPrefs.KeepOverridePricesQuoteAnswer keepOverridePricesAnswer, float customerDiscount)
+        {
+            affectedLineItemMasters = null;
+
+            // The hook sees the quote as the window has it.
+            appObject.GetQuoteDirtyData(quote);
+            if (!programmingPoints.BeforeGlobalChanges(quote, appObject))
+                return false;
+
+            ConfiguratorStruct cs = ChooseConfiguratorForGlobalChange(false, programmingPoints, quote, appObject, parentControl, isQuoteView);
+            if (cs == null)
+                return false;
+
+            bool success = false;
+            AGlobalChangesForm changesForm = findAndReplace
+                ? (AGlobalChangesForm)new GlobalChangesFindAndReplace(appObject, quote, cs, programmingPoints)
+                : new GlobalChanges(appObject, quote, cs, false, productChange, programmingPoints);
+            using (changesForm)
+            {
+                changesForm.Icon = formIcon;
+                changesForm.KeepOverridePricesQuoteAnswer = keepOverridePricesAnswer;
+                if (changesForm.ShowDialog(parentControl) != DialogResult.OK)
+                    return false;
+
+                // The form's accept stored the answer to keeping overridden prices.
+                success = ShowStatusAndApplyChanges(changesForm.GetChosenOptions(), changesForm.KeepOverridePricesQuoteAnswer, cs, out affectedLineItemMasters,
+                    doUpdateLinesLogic, programmingPoints, quote, appObject, formIcon, parentControl, out bool accepted);
+                if (success && !forAlternate)
+                    GlobalChangesHelper.AfterRunGlobalChanges(quote, affectedLineItemMasters, findAndReplace, productChange, customerDiscount, appObject, programmingPoints);
+                if (success && accepted && !programmingPoints.AfterGlobalChanges(quote, appObject))
+                    success = false;
+            }
+            return success;
+        }
+
+        /// <summary>
+        /// The status window applies the chosen changes line by line (its own method: the window is WPF). True when a
+        /// change succeeded or a line was edited there, as after a configurator edit; accepted: the user accepted them.
+        /// </summary>
+        private static bool ShowStatusAndApplyChanges(GlobalChangeOptions options, ApplicationPrefs.KeepOverridePricesQuoteAnswer keepPrices,
+            ConfiguratorStruct cs, out List<Guid> affectedLineItemMasters, bool doUpdateLinesLogic, AProgrammingPoints programmingPoints,
+            clsQuotation quote, clsApplicationObject appObject, Icon formIcon, Control parentControl, out bool accepted)
+        {
+            GlobalChangeStatusWPF window = new GlobalChangeStatusWPF(options, quote, appObject, keepPrices.KeepDealerPricing,
+                keepPrices.KeepCustomerPricing, cs, System.Threading.Thread.CurrentThread.CurrentUICulture, GlobalChangesContext.CenterPoint,
+                doUpdateLinesLogic, formIcon, programmingPoints, false);
+            Form parentForm = parentControl == null ? null : parentControl.FindForm();
+            if (parentForm != null)
+                UIHelper.SetWPFWindowWithWinFormsParentWindow(window, parentForm);
+            window.ShowDialog();
+
+            affectedLineItemMasters = window.AffectedLineItemMasters;
+            accepted = window.WasAccepted;
+            return window.Success || window.HasEditedLine;
+        }
+
+        /// <summary>
+        /// The configurator whose global changes (seriesChange: whose series changes) to run: among those that have
+        /// them and can change at least one line of the quote, the ones the user may choose (as the new line window
+        /// offers them); with one it is taken, with several the user picks. None: a message, and null; null too when
+        /// the user cancels.
+        /// </summary>
+        public static ConfiguratorStruct ChooseConfiguratorForGlobalChange(bool seriesChange, AProgrammingPoints programmingPoints, clsQuotation quote,
+            clsApplicationObject appObject, Control parentControl, bool isQuoteView)
+        {
+            GCNewWorkFlow flow = new GCNewWorkFlow();
+            flow.Initialize(quote, programmingPoints, appObject);
+
+            ConfiguratorStructList withChanges = new ConfiguratorStructList();
+            foreach (ConfiguratorStruct cs in appObject.LocalDataAccess.GetAllConfigurators(true, false))
+            {
+                if (string.IsNullOrEmpty(seriesChange ? cs.GlobalChangesSeries : cs.GlobalChanges))
+                    continue;
+                foreach (clsLineItemMaster lim in quote.LineItemMasters)
+                {
+                    if (flow.IsGloballyChangeableLIM(lim, cs.ConfiguratorID, (ConfiguratorTypes)cs.ConfiguratorType, false))
+                    {
+                        withChanges.Add(cs);
+                        break;
+                    }
+                }
+            }
+
+            ConfiguratorChoiceList choices = new ChooseConfiguratorHelper(appObject, programmingPoints, withChanges, quote).GetConfiguratorsForUser(isQuoteView);
+            ConfiguratorStructList candidates = new ConfiguratorStructList();
+            foreach (ConfiguratorStruct cs in withChanges)
+            {
+                if (choices.ContainsChoiceWithConfiguratorID(cs.ConfiguratorID))
+                    candidates.Add(cs);
+            }
+
+            if (candidates.Count == 0)
+            {
+                ZALDETIABox.Show(PrefsGlobalChangesResources.Strings.TheQuoteDoesNotContainAnyItemsThatAllowGlobalChanges,
+                    seriesChange ? PrefsGlobalChangesResources.Strings.GlobalChangeSeries : PrefsGlobalChangesResources.Strings.GlobalChanges);
+                return null;
+            }
+            if (candidates.Count == 1)
+                return candidates[0];
+
+            using (ChooseConfigurator choose = new ChooseConfigurator(candidates, appObject.User, appObject.AppConfig, appObject, programmingPoints, quote, isQuoteView, false))
+            {
+                return choose.ShowDialog(parentControl) == DialogResult.OK ? choose.Configurator : null;
+            }
+        }
+
         /// <summary>
         /// Runs the configurator over the line with the changes (the callers' DoPerformGlobalChangesConfiguratorCall):
         /// sets bTempSuccess to what the configurator call returned.

@@ -73,6 +73,11 @@ namespace ZALDETIA.ApplicationObject
 				@"XPExtendedWarranty.ico",				//	38
 				@"XPRework.ico",						//	39
 				@"Assessment.png",						//  40
+				null,									//  41 PayToAddTreeViewItem: no image of its own
+				@"ImageZoom.ico",						//  42
+				@"ImageZoomSkip.ico",					//  43
+				@"RepricedLine.ico",					//  44
+				@"SpecialUnitDrawingSet.ico",			//  45
 			};
 			// Images load lazily on first request; a null slot means not loaded yet.
 			Images = new BitmapImage[ ImageNames.Length ];
@@ -95,7 +100,7 @@ namespace ZALDETIA.ApplicationObject
 			if( ( Index >= 0 ) && ( Index < Images.Length ) )
 			{
 				Image = Images[ Index ];
-				if( Image == null )
+				if( Image == null && ImageNames[ Index ] != null )
 				{
 					Image = new BitmapImage();
 					Image.BeginInit();

@@ -51,6 +51,11 @@ namespace ZALDETIA.ApplicationObject
 		PayToAddTreeViewItem,
 		ServicePart = XPServiceOrder,
 		ViewImage = XPViewImage,
-		ViewIcons = XPViewIcons
+		ViewIcons = XPViewIcons,
+		// Named by 232's line item rows (the image zoom icon, the repriced line and special unit drawing icons).
+		ImageZoom = PayToAddTreeViewItem + 1,
+		ImageZoomSkip,
+		RepricedLineIcon,
+		SpecialUnitDrawingSet
 	}
 }

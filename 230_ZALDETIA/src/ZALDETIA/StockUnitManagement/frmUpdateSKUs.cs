@@ -92,7 +92,7 @@ namespace ZALDETIA.StockUnitManagement
 
         private void LoadPKVersions()
         {
-            Guid guidConfigurator = m_oAppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.StockUnit);
+            Guid guidConfigurator = m_oAppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.StockUnitConfigurator);
 
             foreach (DataRow dtR in
                      m_oAppObject.LocalDataAccess.GetConfiguratorVersions(guidConfigurator, true, false, false).Tables[0].Rows)

@@ -16,6 +16,19 @@ namespace ZALDETIA.WCF
         public List<Guid> Groups { get; set; } = new List<Guid>();
 
         /// <summary>
+        /// The name of the presentation's file on disk: its file name with its extension ("Windows.pdf" for
+        /// "Windows" and pdf; a name that already ends with the extension stays as it is).
+        /// </summary>
+        public string ActualFileName
+        {
+            get
+            {
+                string sExtension = "." + FileExtension.ToString();
+                return FileName.EndsWith(sExtension, StringComparison.OrdinalIgnoreCase) ? FileName : FileName + sExtension;
+            }
+        }
+
+        /// <summary>
         /// Fills list with the presentations the XML holds (as the server sends them).
         /// </summary>
         public static void LoadListFromSerialization(List<WBCPresentation> list, string xml)

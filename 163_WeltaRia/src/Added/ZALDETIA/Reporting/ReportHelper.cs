@@ -1,5 +1,5 @@
 // ReportHelper: missing from the first commit; written from its callers (the report viewers release their report
-// through it before the viewer control).
+// through it before the viewer control; the report viewer program and 174 print and export through it).
 using ZALDETIA.ActiveReports;
 
 namespace ZALDETIA.Reporting
@@ -30,6 +30,72 @@ namespace ZALDETIA.Reporting
             report.LoadSubReports(dataSource, dataSourceIsFile, allActiveReports);
             report.RunReport(false);
             return report;
+        }
+
+        /// <summary>
+        /// Runs the report here, in this process, and prints it. False (no page counted) when the report's expressions
+        /// failed; the ActiveReports timeout is not applied (see GenerateReport).
+        /// </summary>
+        public static bool RunAndPrintReport(string dataSource, bool dataSourceIsFile, string definition, string recordSetPattern,
+            System.Collections.IList allActiveReports, ZALDETIA.CommonLibrary.ActiveReportLayoutType layoutType,
+            System.Collections.Generic.List<ZALDETIA.CommonLibrary.ScriptReference> scriptReferences, bool showPrintDialog,
+            int? activeReportsTimeout, out int pageCount)
+        {
+            pageCount = 0;
+            ActiveReportWrapper report = GenerateReport(dataSource, dataSourceIsFile, definition, recordSetPattern, allActiveReports, false,
+                layoutType, scriptReferences, activeReportsTimeout);
+            try
+            {
+                if (!string.IsNullOrEmpty(report.ExpressionErrorMessage))
+                    return false;
+                ActiveReportDocument document = report.GetDocument();
+                document.PrintDocument(showPrintDialog, showPrintDialog, false);
+                pageCount = document.PageCount;
+                return true;
+            }
+            finally
+            {
+                DisposeReport(ref report);
+            }
+        }
+
+        /// <summary>
+        /// Runs the report here, in this process, and writes it to the file in the export type asked for (the
+        /// in-process twin of ReportOutOfProcessLogic.RunAndExportReportInSeperateProcess). Tiff is written compressed.
+        /// </summary>
+        public static void RunAndExportReport(ReportExportTypes exportType, string dataSource, bool dataSourceIsFile, string definition,
+            string recordSetPattern, System.Collections.IList allActiveReports, string destinationFileName,
+            ZALDETIA.CommonLibrary.ActiveReportLayoutType layoutType, System.Collections.Generic.List<ZALDETIA.CommonLibrary.ScriptReference> scriptReferences,
+            int? activeReportsTimeout)
+        {
+            ActiveReportWrapper report = GenerateReport(dataSource, dataSourceIsFile, definition, recordSetPattern, allActiveReports, false,
+                layoutType, scriptReferences, activeReportsTimeout);
+            try
+            {
+                ActiveReportDocument document = report.GetDocument();
+                switch (exportType)
+                {
+                    case ReportExportTypes.Pdf:
+                        document.ExportPDFToFile(destinationFileName);
+                        break;
+                    case ReportExportTypes.UncompressedTiff:
+                        document.ExportTIFFToFile(destinationFileName, false);
+                        break;
+                    case ReportExportTypes.MHtml:
+                        document.ExportMHTMLToFile(destinationFileName, new ZALDETIA.CommonLibrary.ActiveReports.HTMLExportOptions());
+                        break;
+                    case ReportExportTypes.Html:
+                        document.ExportHTMLToFiles(destinationFileName, new ZALDETIA.CommonLibrary.ActiveReports.HTMLExportOptions());
+                        break;
+                    default:
+                        document.ExportTIFFToFile(destinationFileName, true);
+                        break;
+                }
+            }
+            finally
+            {
+                DisposeReport(ref report);
+            }
         }
     }
 }

@@ -1,0 +1,109 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using System.Xml;
+using Moq;
+using ReportViewer;
+using Xunit;
+using ZALDETIA.ActiveReports;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.CenterpointUI;
+using ZALDETIA.CommonLibrary;
+using ZALDETIA.CommonLibrary.PerformanceData;
+using ZALDETIA.CommonLibrary.Quotation;
+using ZALDETIA.CommonLibrary.Security;
+using ZALDETIA.Reporting;
+using ZALDETIA.User;
+
+namespace Suite.Tests
+{
+    public class ReportingAndNotesTests
+    {
+        private static clsApplicationObject App(string dir)
+        {
+            Directory.CreateDirectory(dir);
+            new Encryption().Encrypt("<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:1/\"/></CONFIGURATION>", Path.Combine(dir, "Paradigm.config.enc"));
+            File.WriteAllText(Path.Combine(dir, "paradigmIP.config"), "<CONFIGURATION/>");
+            return new clsApplicationObject(new ApplicationObjectCreationParams
+            {
+                AppPath = dir, AppConfig = new clsApplicationConfiguration(dir), SkipLocalDataAccessInitialization = true,
+                User = new clsUser { UserID = Guid.NewGuid(), UserName = "ann" }
+            });
+        }
+
+        // Showing a prepared report opens the viewer window in process; once it is closed, one report view is recorded.
+        [Fact]
+        public void DisplayingAReportShowsTheViewerAndRecordsOneView()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "pqr-" + Guid.NewGuid().ToString("N"));
+            IAddPerformanceData saved = AddPerformanceDataStatic.AddPerformanceDataObject;
+            var performance = new Mock<IAddPerformanceData>();
+            AddPerformanceDataStatic.AddPerformanceDataObject = performance.Object;
+            Timer closer = new Timer { Interval = 200 };
+            closer.Tick += (s, e) => { foreach (Invoice open in Application.OpenForms.OfType<Invoice>().Where(f => f.Modal).ToList()) open.Close(); };
+            try
+            {
+                clsApplicationObject app = App(dir);
+                ActiveReportWrapper report = ReportHelper.GenerateReport("<Quote/>", false,
+                    "<Report><Section Name=\"Detail\"><Control Type=\"TextBox\" Name=\"t\" Text=\"Order 17\"/></Section></Report>", "//Quote",
+                    new ActiveReportList(), false, ActiveReportLayoutType.Version9, null, null);
+                using (PrintQuoteReport printing = new PrintQuoteReport(app, dir, null, null))
+                {
+                    closer.Start();
+                    printing.PrintReport(QuotePrintOptions.Display, report, "Acknowledgement",
+                        new clsQuotation { QuotationID = Guid.NewGuid(), UserQuoteNumber = "17" }, false, null, "R1");
+                }
+                performance.Verify(p => p.InsertPerformanceRecordOperationTotals(OperationType.ViewReport, true, ConfiguratorTypes.CenterpointReports, 1, false, null, "R1"), Times.Once());
+                performance.Verify(p => p.InsertPerformanceRecordOperationTotals(OperationType.PrintReport, It.IsAny<bool>(), It.IsAny<ConfiguratorTypes>(), It.IsAny<int>(), It.IsAny<bool>(), It.IsAny<int?>(), It.IsAny<string>()), Times.Never());
+            }
+            finally
+            {
+                closer.Dispose();
+                AddPerformanceDataStatic.AddPerformanceDataObject = saved;
+                Directory.Delete(dir, true);
+            }
+        }
+
+        // The line's notes window edits the notes the configuration shows at line level: OK stamps the edited note with
+        // the user, and the notes it cannot edit or does not show keep their text.
+        [Fact]
+        public void LineNotesWindowStampsTheEditedNoteAndKeepsTheOthers()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "lin-" + Guid.NewGuid().ToString("N"));
+            try
+            {
+                clsApplicationObject app = App(dir);
+                var line = new clsLineItem { LINotes = "<notes><note2 lastmodifiedusername=\"bob\">Gate code 4411</note2><note3>Old</note3></notes>" };
+                var notes = new List<NoteRuntimeInformation>
+                {
+                    new NoteRuntimeInformation(new QuoteNoteConfiguration(NoteTypes.Note1)) { IsVisible = true, IsEnabled = true },
+                    new NoteRuntimeInformation(new QuoteNoteConfiguration(NoteTypes.Note2)) { IsVisible = true, IsEnabled = false },
+                    new NoteRuntimeInformation(new QuoteNoteConfiguration(NoteTypes.Note3)) { IsVisible = false, IsEnabled = true },
+                };
+                using (var form = new FormLineItemNotes(null, app, line, null, notes, new clsLineItemMaster(), null))
+                {
+                    form.Show();
+                    Assert.True(((TextBox)form.Controls.Find("txtNote2", true)[0]).ReadOnly);
+                    Assert.Empty(form.Controls.Find("txtNote3", true));
+                    ((TextBox)form.Controls.Find("txtNote1", true)[0]).Text = " Measure again ";
+                    ((Button)form.AcceptButton).PerformClick();
+                }
+
+                XmlDocument doc = new XmlDocument();
+                doc.LoadXml(line.LINotes);
+                Assert.Equal("Measure again", doc.DocumentElement["note1"].InnerText);
+                Assert.Equal("ann", doc.DocumentElement["note1"].GetAttribute("lastmodifiedusername"));
+                Assert.Equal("Gate code 4411", doc.DocumentElement["note2"].InnerText);
+                Assert.Equal("bob", doc.DocumentElement["note2"].GetAttribute("lastmodifiedusername"));
+                Assert.Equal("Old", doc.DocumentElement["note3"].InnerText);
+            }
+            finally
+            {
+                Directory.Delete(dir, true);
+            }
+        }
+    }
+}
