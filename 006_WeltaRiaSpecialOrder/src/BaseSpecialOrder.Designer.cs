@@ -9,7 +9,6 @@ using ZALDETIA.ApplicationConfiguration.CustomProcess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.Configuration;
 using DorroTo.RenderControl.DrawDXF;
 using DorroTo.RenderControl.Primes;
 using ZALDETIA.PriceMods;
@@ -17,15 +16,11 @@ using ZALDETIA.CallOldParadigm;
 using ZALDETIA.User;
 using ZALDETIA.InventoryManager;
 using ZALDETIA.InventoryManager.CommonLibrary;
-using ZALDETIA.InventoryManager.DataAccess;
-using ZALDETIA.InventoryManager.TransactionObjects;
 using ZALDETIA.HelperClasses;
 using WeltaRia;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.WebCommon;
-using ZALDETIA.InterfaceForSpecialOrder;
 using ZALDETIA.SchedulerNET;
-using ZALDETIA.CommonLibrary.Messaging.ClassLibrary.Configuration;
 
 namespace WeltaRia.SpecialOrder
 {

@@ -17,7 +17,6 @@ using ZALDETIA.ApplicationConfiguration.CustomProcess;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.Configuration;
 using DorroTo.RenderControl.DrawDXF;
 using DorroTo.RenderControl.Primes;
 using ZALDETIA.PriceMods;
@@ -25,16 +24,13 @@ using ZALDETIA.CallOldParadigm;
 using ZALDETIA.User;
 using ZALDETIA.InventoryManager;
 using ZALDETIA.InventoryManager.CommonLibrary;
-using ZALDETIA.InventoryManager.DataAccess;
-using ZALDETIA.InventoryManager.TransactionObjects;
 using ZALDETIA.HelperClasses;
 using WeltaRia;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.WebCommon;
-using ZALDETIA.InterfaceForSpecialOrder;
 using ZALDETIA.SchedulerNET;
-using ZALDETIA.CommonLibrary.Messaging.ClassLibrary.Configuration;
 using ZALDETIA.GeneralUI;
+using ConfiguratorStruct = ZALDETIA.CommonLibrary.ConfiguratorStruct;
 #endregion
 
 namespace WeltaRia.SpecialOrder
@@ -801,7 +797,7 @@ namespace WeltaRia.SpecialOrder
                 foreach (clsLineItem li in m_oLIM.LineItems)
                 {
                     sDocuments += li.SpecialOrderChangesDocument + "|||";
-                    bReadOnly |= li.Canceled == ZALDETIA.CommonLibrary.Quotation.CanceledStatus.ItemCanceled;
+                    bReadOnly |= li.Canceled == ZALDETIA.CommonLibrary.Quotation.CanceledStatus.Canceled;
                     lineNumHT.Add(li.Number, li.LineItemID);
                 }
 
@@ -814,7 +810,7 @@ namespace WeltaRia.SpecialOrder
                 // m_oLIM is passed by ref, so the configurator may hand back a different LIM
                 // object. That is why the current line and the silent lines are looked up again
                 // below instead of reusing the old references.
-                bool bRes = oCC.CallConfiguratorEditLineItemMaster(ref m_oLIM, true, bReadOnly, true);
+                bool bRes = oCC.CallConfiguratorEditLineItemMaster(ref m_oLIM, true, bReadOnly, true, false);
                 string sNewHashCode = m_oLIM.UnitConfigurationHashCode;
 
                 string sNewDocuments = "";
@@ -901,7 +897,7 @@ namespace WeltaRia.SpecialOrder
                                     //disable the final approval button on this form (in case it is currently showing)
                                     m_oLI.SpecialOrderApproval = false;
                                     //set status for the customer view
-                                    m_oLI.specialOrderStatus = SpecialOrderStatus.STATUS_NONE;
+                                    m_oLI.specialOrderStatus = SpecialOrderStatus.None;
                                     m_oLI.SpecialOrderStatusID = 0;
                                     m_oLI.SpecialOrderOpened = false;
                                     m_oLI.SpecialOrderEmailSent = DateTime.MinValue;
@@ -1473,10 +1469,10 @@ namespace WeltaRia.SpecialOrder
                 {
                     // Only inventory manager lines without a step get a synthetic step targeting
                     // COMPLETE. Every other caller of this path needs m_oCurrentStep set.
-                    if (m_oCurrentStep == null && m_oLI.ConfiguratorType == ConfiguratorTypes.ConfiguratorType_INVENTORYMANAGER) // Only Inventory Manager uses this route.
+                    if (m_oCurrentStep == null && m_oLI.ConfiguratorType == ConfiguratorTypes.Inventory) // Only Inventory Manager uses this route.
                     {
                         m_oCurrentStep = new CustomProcessStep();
-                        m_oCurrentStep.TargetStatus = SpecialOrderStatus.STATUS_COMPLETE;
+                        m_oCurrentStep.TargetStatus = SpecialOrderStatus.Complete;
                     }
                     //set the date
                     if (m_oLI.specialOrderStatus != m_oCurrentStep.TargetStatus)
@@ -1488,7 +1484,7 @@ namespace WeltaRia.SpecialOrder
 
                 if (!m_bEnableCustomProcessWF && (comboApproval.SelectedIndex == 1))
                 {
-                    m_oLI.specialOrderStatus = SpecialOrderStatus.STATUS_COMPLETE;
+                    m_oLI.specialOrderStatus = SpecialOrderStatus.Complete;
                 }
 
                 m_oLI.SpecialOrderCanCopy = true;
@@ -1600,7 +1596,7 @@ namespace WeltaRia.SpecialOrder
                     // both stamp the status date.
                     if (CancelFinal)
                     {
-                        m_oLI.specialOrderStatus = SpecialOrderStatus.STATUS_ERROR;
+                        m_oLI.specialOrderStatus = SpecialOrderStatus.Error;
                         m_oLI.SpecialOrderDate = m_oAppObject.RemoteDataAccessSQL.GetServerTime();
                     }
                     else
@@ -1657,7 +1653,7 @@ namespace WeltaRia.SpecialOrder
                     //If close on final or 
                     if (m_oCurrentStep.FinalStep || m_oCurrentTask.ChildLinks.Count == 0 || CancelFinal || (m_oLI.SpecialOrderUnit == false))
                     {
-                        m_oAppObject.RemoteDataAccessSQL.UpdateQuoteStatus(m_gQuoteID, QuoteStatus.STATUS_ACTIVE);
+                        m_oAppObject.RemoteDataAccessSQL.UpdateQuoteStatus(m_gQuoteID, QuoteStatus.Active);
 
                     }
                     else
@@ -1876,7 +1872,7 @@ namespace WeltaRia.SpecialOrder
                     //If close on final or 
                     if (m_oCurrentStepDynamic.FinalStep || CancelFinal || (m_oLI.SpecialOrderUnit == false) || m_oLI.SpecialOrderApproval)
                     {
-                        m_oAppObject.RemoteDataAccessSQL.UpdateQuoteStatus(m_gQuoteID, QuoteStatus.STATUS_ACTIVE);
+                        m_oAppObject.RemoteDataAccessSQL.UpdateQuoteStatus(m_gQuoteID, QuoteStatus.Active);
                         if (m_oCurrentStepDynamic.FinalStep && !m_bEnableCustomProcessWF)
                             m_oLI.SpecialOrderEmailSent = DateTime.MinValue;
                     }
@@ -1960,7 +1956,7 @@ namespace WeltaRia.SpecialOrder
             if (!m_oProgrammingPoints.DoesTieredPricingExistForBrand(param) && !m_oLI.DoesTieredPricingExist())
             {
                 var beforeUpdateMarginParams = new WeltaRia.ProgrammingPoints.BeforeUpdateMarginParameters(
-                    WeltaRia.ProgrammingPoints.BeforeUpdateMarginParametersTypes.SingleLineItem,
+                    WeltaRia.ProgrammingPoints.BeforeUpdateMarginParametersTypes.LineItem,
                     m_oQuote,
                     m_oLIM,
                     m_oLI,
@@ -1972,7 +1968,7 @@ namespace WeltaRia.SpecialOrder
                 m_oAppObject.UpdateMarginFromQuote(m_oLIM, m_oLI, m_oQuote, true, false, useCustomerListPriceCodes);
 
                 var afterUpdateMarginParams = new WeltaRia.ProgrammingPoints.AfterUpdateMarginParameters(
-                    WeltaRia.ProgrammingPoints.AfterUpdateMarginParametersTypes.SingleLineItem,
+                    WeltaRia.ProgrammingPoints.AfterUpdateMarginParametersTypes.LineItem,
                     m_oQuote,
                     m_oLIM,
                     m_oLI,
@@ -2533,13 +2529,13 @@ namespace WeltaRia.SpecialOrder
             #endregion
 
             #region open multilevel BOM viewer to display
-            bomContent = ZALDETIA.CommonLibrary.MultilevelBom.GetMultilevelBillOfMaterialsForLine(sBOM, ref rootName);
+            bomContent = ZALDETIA.CommonLibrary.MultilevelBom.GetMultilevelBillOfMaterialsForLine(sBOM, out rootName);
 
             CallConfigurator.EnsureAppObjectConfiguratorLatestVersionsSet(m_oAppObject);
 
             // m_oViewer is held in a field so the part search handler can send its result into the
             // open viewer; it is cleared after the dialog closes.
-            this.m_oViewer = new ZALDETIA.CommonLibrary.MultilevelBomViewer(new CommonLibrary.MultiLevelBomViewerParameters()
+            this.m_oViewer = new ZALDETIA.CommonLibrary.MultilevelBomViewer(new ZALDETIA.CommonLibrary.MultiLevelBomViewerParameters()
             {
                 Wrappers = bomContent,
                 Editable = true,
@@ -2993,7 +2989,7 @@ namespace WeltaRia.SpecialOrder
                 if (oLineItem.LineItemID != m_oLI.LineItemID)
                 {
                     oLineItem.SpecialOrderApproval = false;
-                    oLineItem.specialOrderStatus = SpecialOrderStatus.STATUS_NONE;
+                    oLineItem.specialOrderStatus = SpecialOrderStatus.None;
                     oLineItem.SpecialOrderStatusID = 0;
                     oLineItem.SpecialOrderOpened = false;
                     oLineItem.SpecialOrderEmailSent = DateTime.MinValue;
@@ -3073,7 +3069,7 @@ namespace WeltaRia.SpecialOrder
                 WorkflowHelperShared.AddCustomProcessTasks(m_oAppObject, m_oSilentlyProcessingLIs, ref oWorkFlowInfo, oWF, true);
 
                 //Insert silent task into the database
-                WorkflowHelperShared.UpdateQuoteWorkflow(m_oAppObject, oWorkFlowInfo, true);
+                WorkflowHelperShared.UpdateQuoteWorkflow(m_oAppObject, oWorkFlowInfo, true, false);
                 WorkflowHelperShared.CleanUpOrphanedTasks(m_oQuote, m_oSilentlyProcessingLIs, m_oLIM);
 
                 if (isSaveToDatabase)

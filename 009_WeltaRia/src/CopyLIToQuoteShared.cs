@@ -15,8 +15,6 @@ using WeltaRia.CenterpointQuoteControlsResources;
 using WeltaRia.SpecialOrder;
 using WeltaRia.CenterpointResources;
 using Strings = WeltaRia.CenterpointResources.Strings;
-using CommonLibrary = ZALDETIA.CommonLibrary;
-using HelperClasses = ZALDETIA.HelperClasses;
 
 namespace WeltaRia
 {

@@ -20,7 +20,6 @@ using ZALDETIA.GeneralUI;
 using WeltaRia.SpecialOrder;
 using ZALDETIA.HelperClasses;
 using HelperClassesResources = ZALDETIA.HelperClasses.Resources;
-using HelperClasses = ZALDETIA.HelperClasses;
 
 namespace WeltaRia
 {

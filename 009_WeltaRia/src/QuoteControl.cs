@@ -23,7 +23,6 @@ using ZALDETIA.WorkflowProject;
 
 using Binding = System.Windows.Forms.Binding;
 using Point = System.Drawing.Point;
-using HelperClasses = ZALDETIA.HelperClasses;
 using Message = System.Windows.Forms.Message;
 
 namespace WeltaRia

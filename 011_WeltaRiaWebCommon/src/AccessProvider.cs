@@ -259,6 +259,10 @@ namespace WeltaRia.WebCommon
         ABTests = 562949953421312,
         UserToTwoStepCompany = 1125899906842624,
         ClientInstallers = 2251799813685248, DiscountsAndDistributors = 4503599627370496, PromotionsClientOverride = 9007199254740992, PromotionsDistributorOverride = 18014398509481984, ClientSynchronization = 36028797018963968, All = -1,
+        // Named by 078 (new quote: the last category synchronized).
+        CrossUserMessages = 72057594037927936,
+        // Named by 078 (MasterControl: the template tab waits on the global price changes).
+        HandleGlobalPriceChanges = 144115188075855872,
         ABTestDefinitions = ABTests, AccessorySetup = AccessoryManagement, CenterpointViews = CenterPointViews, ClientTaxCodes = ClientsTaxCodes, DiscountCodesForUser = DiscountCodes, FavoriteData = MyFavorites, HeldItem = HeldItemTypes, ImageOverlayData = ProductTreeNodeOverlayImages, LicensedApplications = Licenses, PricingProfiles = PricingProfile,
         ProjectQuestionConfigurations = ProjectsQandAConfig, QuotePrintHeaders = UserQuotePrintHeaders, ShippingZones = ShippingZone, SyncClientDisclaimers = ClientDisclaimers, SyncClientNotes = ClientNotes, SyncCompanies = TwoStepCompany, SyncFavorites = MyFavorites, SyncFullDiscounts = Discounts, SyncInstallCats = InstallationCategories, SyncInstallers = Installers,
         SyncPayTerms = PayTerms, SyncPriceBooks = PriceBooks, SyncPromotionClients = Promotions, SyncPromotionClientDiscountOverrides = PromotionsClientOverride, SyncRuleFilteringBrandCatalogVersions = BrandVersionFilterRule, SyncSalesReps = SalesRep, SyncTaxCodes = TaxCode2, SyncTemplates = Templates, SyncUsersToCompanies = UserToTwoStepCompany,
@@ -383,7 +387,9 @@ namespace WeltaRia.WebCommon
         SellPrice,
         NOT_DEFINED = NotSet,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        Fixed = 7
+        Fixed = 7,
+        // Named by 161 (ClientInfo: a new company's markup price type).
+        SuggestedRetail = 8, ManufacturerCost = 9
     }
 
     public interface IOwnedDataSerializable

@@ -137,11 +137,11 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>
         /// object
         /// </summary>
-        public CommonLibrary.WorkOrder WorkOrderObj;
+        public ZALDETIA.CommonLibrary.Scheduling.WorkOrder WorkOrderObj;
         /// <summary>
         /// object
         /// </summary>
-        public CommonLibrary.PurchaseItem PurchaseItemObj;
+        public ZALDETIA.CommonLibrary.Scheduling.PurchaseItem PurchaseItemObj;
     }
 
     /// <summary>Production Run Status</summary>
@@ -359,8 +359,9 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>Here as well</summary>
         InventoryTransferRequestReport,
         /// <summary>Here as well</summary>
-        ShipmentCompletionReport
-
+        ShipmentCompletionReport,
+        // Named by 199 (the item search prints item master labels).
+        ItemMasterLabel
     }
 
 
@@ -477,6 +478,12 @@ namespace ZALDETIA.SchedulerNET
         ScanAdjustInventory,
         ScanInventoryRequest,
         ScanReworkOrder,
-        ScanItemMaster
+        ScanItemMaster,
+        // Named by 199 (the inventory item search and the purchase order window keep their fields here).
+        SearchFormInventory,
+        SearchFormPurchaseOrder,
+        PurchaseOrderForm,
+        // Named by 199 (the special part search keeps its fields here).
+        SearchSpecialParts
     }
 }

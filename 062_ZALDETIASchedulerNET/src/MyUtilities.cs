@@ -4,9 +4,7 @@ using System.Collections;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.CommonLibrary.Scheduling.Schema;
 using ZALDETIA.CommonLibrary.Security;
-using ZALDETIA.CommonLibrary.Messaging;
 using System.Drawing.Printing;
 
 namespace ZALDETIA.SchedulerNET

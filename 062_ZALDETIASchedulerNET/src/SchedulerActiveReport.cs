@@ -16,6 +16,14 @@ namespace ZALDETIA.SchedulerNET
     /// </summary>
     public class SchedulerActiveReport : BaseSerialization, IActiveReport
     {
+        // IActiveReport (111) asks every stored report for its script references; a scheduler report stores none, so
+        // the report runs with an empty list. Explicit, so the serialization of the public properties is unchanged.
+        private readonly System.Collections.Generic.List<ScriptReference> m_lScriptReferences = new System.Collections.Generic.List<ScriptReference>();
+        System.Collections.Generic.List<ScriptReference> IActiveReport.ScriptReferences
+        {
+            get { return m_lScriptReferences; }
+        }
+
         #region FromTable
         /// <summary>
         /// A byte set to 1 by default; it is a public property, so it is serialized too.

@@ -7,7 +7,7 @@ using ZALDETIA.User;
 
 namespace ZALDETIA.SchedulerNET
 {
-    public class BaseDataAccess
+    public partial class BaseDataAccess
     {
         public BaseDataAccess()
         {

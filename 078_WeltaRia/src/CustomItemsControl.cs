@@ -842,7 +842,7 @@ namespace WeltaRia
                     string strDescription = "";
                     bool bIsChildLine = false;
 
-                    m_oWFHelper.GetLineItemInfo(oTask, out strLineNumber, out strDescription, out bIsChildLine);
+                    m_oWFHelper.GetLineItemInfo(oTask, ref strLineNumber, ref strDescription, ref bIsChildLine);
                     // When a quote is loaded, its in-memory line item description is used instead
                     // of the helper's, with line breaks removed. This shows edits that have not
                     // been saved yet.
@@ -978,7 +978,7 @@ namespace WeltaRia
                 else
                 {
                     //this is being called from a quote - need to check for locks and save updates
-                    if (m_oWFHelper.CheckQuoteLock(oTask.QuoteID, out strUserLocked) == false)
+                    if (m_oWFHelper.CheckQuoteLock(oTask.QuoteID, ref strUserLocked) == false)
                     {
                         // In queue mode, the WF info is read from the store again. The grid's
                         // cached task is swapped for the stored one with the same Instance, so the
@@ -1093,7 +1093,7 @@ namespace WeltaRia
                 else
                 {
                     //this is being called from a quote - need to check for locks and save updates
-                    if (m_oWFHelper.CheckQuoteLock(oTask.QuoteID, out strUserLocked) == false)
+                    if (m_oWFHelper.CheckQuoteLock(oTask.QuoteID, ref strUserLocked) == false)
                     {
                         QuoteWFInfo quoteWFInfo = m_oWFHelper.GetQuoteWFInfo(oTask.QuoteID);
                         oTask = quoteWFInfo.Tasks.GetTaskByInstance(oTask.Instance);
@@ -1133,7 +1133,7 @@ namespace WeltaRia
                 }
                 else
                 {
-                    if (m_oWFHelper.CheckQuoteLock(oTask.QuoteID, out strUserLocked) == false)
+                    if (m_oWFHelper.CheckQuoteLock(oTask.QuoteID, ref strUserLocked) == false)
                     {
                         QuoteWFInfo quoteWFInfo = m_oWFHelper.GetQuoteWFInfo(oTask.QuoteID);
                         oTask = quoteWFInfo.Tasks.GetTaskByInstance(oTask.Instance);
@@ -1175,7 +1175,7 @@ namespace WeltaRia
                 }
                 else
                 {
-                    if (m_oWFHelper.CheckQuoteLock(oTask.QuoteID, out strUserLocked) == false)
+                    if (m_oWFHelper.CheckQuoteLock(oTask.QuoteID, ref strUserLocked) == false)
                     {
                         // Editing in queue mode does not save WF info. The form's own events and
                         // SaveLineItemChange do the writing.
@@ -1207,7 +1207,7 @@ namespace WeltaRia
             if (!qID.Equals(Guid.Empty))
             {
                 // A locked quote opens the diagram read-only and is not unlocked here.
-                if (m_oWFHelper.CheckQuoteLock(qID, out strUserLocked))
+                if (m_oWFHelper.CheckQuoteLock(qID, ref strUserLocked))
                 {
                     ZALDETIABox.Show(TheQuoteIsCurrentlyLockedBy + strUserLocked + AndIsReadOnly, ViewQuoteDiagram);
                     FormViewQuoteDiagram oForm = new FormViewQuoteDiagram(m_oWFHelper, qID, true);

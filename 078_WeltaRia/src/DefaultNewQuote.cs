@@ -1087,7 +1087,7 @@ namespace WeltaRia
 			string sClientHeader = m_sClientColumnHeader.ToLower();
 
 			//Store the last size of the form
-			Rectangle rect = new Rectangle(this.Left, this.Right, this.Width, this.Height);
+			System.Drawing.Rectangle rect = new System.Drawing.Rectangle(this.Left, this.Right, this.Width, this.Height);
 			ApplicationPreferences.RectFormNewQuote = rect;
 
 			//Clear the column list
@@ -1421,7 +1421,7 @@ namespace WeltaRia
 			}
 
 			// DO NOT ALLOW A DEALER WITHOUT A SERVICE ORDER LICENSE TO CREATE A SERVICE ORDER
-			if (this.oQuote != null && this.oQuote.ChildType == ChildQuoteTypes.ServiceOrder && this.oUser.UserContext == UserContexts.dealer)
+			if (this.oQuote != null && this.oQuote.ChildType == ChildQuoteTypes.ServiceOrder && this.oUser.UserContext == UserContexts.Dealer)
 			{
 				// ClientID returns gIDClient, which is set from the selected row.
 				if (m_oAppObject.DataAccess.GetLicenseIDForClient(this.ClientID, LicensedModules.ServiceOrder.ToString()) <= 0)
@@ -2049,7 +2049,7 @@ namespace WeltaRia
 			{
 				// A saved size only ever enlarges the draw size; it never shrinks below the
 				// minimum or the widened template-button width.
-				if (oApplicationPreferences.RectFormNewQuote != Rectangle.Empty)
+				if (oApplicationPreferences.RectFormNewQuote != System.Drawing.Rectangle.Empty)
 				{
 					if (oApplicationPreferences.RectFormNewQuote.Width > iDrawWidth)
 					{
@@ -2261,7 +2261,7 @@ namespace WeltaRia
 							// without a ClientID would break those casts.
 							lvi.Tag = row["ClientID"];
 
-							StatusTypes eStatus = StatusTypes.True;
+							StatusTypes eStatus = StatusTypes.Active;
 							if (!row.IsNull("Status"))
 							{
 								eStatus = (StatusTypes)System.Convert.ToInt32(row["Status"]);
@@ -2318,11 +2318,11 @@ namespace WeltaRia
 							//if the current user's client goes to the top of the list.
 							switch (eStatus)
 							{
-								case StatusTypes.True:
+								case StatusTypes.Active:
 									AddClientItem(lvi);
 									break;
 
-								case StatusTypes.False:
+								case StatusTypes.Inactive:
 									lvi.BackColor = System.Drawing.Color.LightYellow;
 									// A new Font is created for every inactive row and is never
 									// disposed here.
@@ -2455,7 +2455,7 @@ namespace WeltaRia
 
 							lvi.Tag = row["ClientID"];
 
-							StatusTypes eStatus = StatusTypes.True;
+							StatusTypes eStatus = StatusTypes.Active;
 							if (!row.IsNull("Status"))
 							{
 								eStatus = (StatusTypes)System.Convert.ToInt32(row["Status"]);
@@ -2463,11 +2463,11 @@ namespace WeltaRia
 
 							switch (eStatus)
 							{
-								case StatusTypes.True:
+								case StatusTypes.Active:
 									AddClientItem(lvi);
 									break;
 
-								case StatusTypes.False:
+								case StatusTypes.Inactive:
 									lvi.BackColor = System.Drawing.Color.LightYellow;
 									lvi.Font = new System.Drawing.Font("Microsoft Sans Serif", 7.8F, System.Drawing.FontStyle.Italic, System.Drawing.GraphicsUnit.Point, ((byte)(0)));
 									AddClientItem(lvi);
@@ -2608,7 +2608,7 @@ namespace WeltaRia
 			{
 				// Only under MoveCurrentUsersClientToTop does the user's default client go to
 				// index 0; any later sort by a column click undoes this.
-				if (oAppConfig.NewQuoteRecordSorting == NewQuoteRecordSortingEnum.MoveCurrentUsersClientToTop)
+				if (oAppConfig.NewQuoteRecordSorting == NewQuoteRecordSortingEnum.DefaultClient)
 				{
 					//Regardless of the sorting method, the current user's default client goes to the top
 					if ((Guid)lvi.Tag == oUser.ClientDefaultID)

@@ -469,7 +469,7 @@ namespace WeltaRia
             {
                 // The saved form size only enlarges the ideal size; it never shrinks it below the
                 // minimum or the template button's extra width.
-                if (oApplicationPreferences.RectFormNewQuote != Rectangle.Empty)
+                if (oApplicationPreferences.RectFormNewQuote != System.Drawing.Rectangle.Empty)
                 {
                     if (oApplicationPreferences.RectFormNewQuote.Width > iDrawWidth)
                         iDrawWidth = oApplicationPreferences.RectFormNewQuote.Width;
@@ -529,7 +529,7 @@ namespace WeltaRia
                         // Hardcoded order types are listed only for users who may override them,
                         // yet such a type can still set the default index, pointing at the last
                         // item added.
-                        if (type.HardcodedType == OrderTypeHardcodedType.Unspecified || m_oAppObject.User.ValidateSecurity("CanOverrideHardcodedOrderTypes"))
+                        if (type.HardcodedType == OrderTypeHardcodedType.None || m_oAppObject.User.ValidateSecurity("CanOverrideHardcodedOrderTypes"))
                         {
                             comboOrderType.Items.Add(type);
                         }
@@ -1296,7 +1296,7 @@ namespace WeltaRia
         private void SavePrefs()
         {
             //Save size and position
-            Rectangle rect = new Rectangle(this.Left, this.Top, this.Width, this.Height);
+            System.Drawing.Rectangle rect = new System.Drawing.Rectangle(this.Left, this.Top, this.Width, this.Height);
             ApplicationPreferences.RectFormNewQuote = rect;
         }
 
@@ -1391,7 +1391,7 @@ namespace WeltaRia
             if (this.oQuote != null && this.oQuote.ChildType == ZALDETIA.CommonLibrary.Quotation.ChildQuoteTypes.ServiceOrder // SO
                    && this.oUser.UserContext == ZALDETIA.CommonLibrary.UserContexts.Retail)
             {
-                if (m_oAppObject.DataAccess.GetLicenseIDForClient(this.ClientID, CommonLibrary.LicensedModules.ServiceOrders.ToString()) <= 0)
+                if (m_oAppObject.DataAccess.GetLicenseIDForClient(this.ClientID, CommonLibrary.LicensedModules.ServiceOrder.ToString()) <= 0)
                 {
                     this.ParentForm.DialogResult = DialogResult.None;
                     if (ShowErrors)
@@ -1446,7 +1446,7 @@ namespace WeltaRia
 
                 this.btnCreateFromTemplate.Enabled = bHasTemplates
                     && this.m_oAppObject.GetLocalSyncCompletedStatus(
-                       WeltaRia.WebCommon.LoginSynchronizationCategories.Template);
+                       WeltaRia.WebCommon.LoginSynchronizationCategories.Templates);
             }
             else
             {

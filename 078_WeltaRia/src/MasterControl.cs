@@ -755,7 +755,7 @@ namespace WeltaRia
         {
             bool valid = quoteHeaderControl1.ValidateCertify();
             if (valid == false && OnValidationError != null)
-                OnValidationError(this.Quote, baseMainControl.ValidationType.QuoteCertifyValidation, ref valid);
+                OnValidationError(this.Quote, baseMainControl.ValidationType.Certify, ref valid);
             return valid;
         }
 
@@ -763,7 +763,7 @@ namespace WeltaRia
         {
             isValid = quoteHeaderControl1.ValidateCashDeposit();
             if (isValid == false && OnValidationError != null)
-                OnValidationError(this.Quote, baseMainControl.ValidationType.QuoteCashValidation, ref isValid);
+                OnValidationError(this.Quote, baseMainControl.ValidationType.CashDeposits, ref isValid);
         }
 
         public bool POCheck(bool store, bool generateErrors)
@@ -832,7 +832,7 @@ namespace WeltaRia
 
             // The billing control is read only while its tab is selected.
             if (oAppObject.AppConfig.ShowPricingAtQuoteLevel && this.m_tcMasterTabControl != null && this.m_tcMasterTabControl.SelectedTab != null &&
-                this.m_tcMasterTabControl.SelectedTab.Tag != null && (QuoteTabs)this.m_tcMasterTabControl.SelectedTab.Tag == QuoteTabs.BillingInfo)
+                this.m_tcMasterTabControl.SelectedTab.Tag != null && (QuoteTabs)this.m_tcMasterTabControl.SelectedTab.Tag == QuoteTabs.Billing)
             {
                 this.masterControlQuoteBillingInfo1.AcquireDirtyData();
             }
@@ -957,7 +957,7 @@ namespace WeltaRia
             TabPage vendorPage = new TabPage(this.oAppObject.AppConfig.VendorQuotesTabName);
             vendorPage.Controls.Add(this.ctlQuoteDealerVendorDisplay);
             this.m_tcMasterTabControl.Controls.Add(vendorPage);
-            vendorPage.Tag = QuoteTabs.DlrQuote;
+            vendorPage.Tag = QuoteTabs.VendorQuotes;
         }
 
         /// <summary>
@@ -1004,7 +1004,7 @@ namespace WeltaRia
                     tpTemp = new TabPage(oAppObject.AppConfig.QuoteWorkflowTabName);
                     tpTemp.Controls.Add(this.workflowQueueControl1);
                     this.m_tcMasterTabControl.Controls.Add(tpTemp);
-                    tpTemp.Tag = QuoteTabs.Workflow;
+                    tpTemp.Tag = QuoteTabs.QuoteWorkflow;
                 }
             }
             else
@@ -1044,7 +1044,7 @@ namespace WeltaRia
             TabPage billingTabPage = new TabPage(this.oAppObject.AppConfig.BillingTabName);
             billingTabPage.Controls.Add(this.masterControlQuoteBillingInfo1);
             this.m_tcMasterTabControl.Controls.Add(billingTabPage);
-            billingTabPage.Tag = QuoteTabs.BillingInfo;
+            billingTabPage.Tag = QuoteTabs.Billing;
         }
 
         private void AddProjectDataTab()
@@ -1138,7 +1138,7 @@ namespace WeltaRia
                 TabPage lineItemAdditionalData = new TabPage("Line Item Additional Info");
                 lineItemAdditionalData.Controls.Add(m_oLineItemAdditionalData);
                 this.m_tcMasterTabControl.Controls.Add(lineItemAdditionalData);
-                lineItemAdditionalData.Tag = QuoteTabs.LineItemAdditionalInfo;
+                lineItemAdditionalData.Tag = QuoteTabs.LineItemAdditionalInformation;
             }
         }
 
@@ -1249,7 +1249,7 @@ namespace WeltaRia
             TabPage templateTabPage = new TabPage(oAppObject.AppConfig.SystemNameTemplateSingular + " Information");
             templateTabPage.Controls.Add(this.ctlTemplateInfo1);
             this.m_tcMasterTabControl.Controls.Add(templateTabPage);
-            templateTabPage.Tag = QuoteTabs.Template;
+            templateTabPage.Tag = QuoteTabs.Templates;
         }
 
         /// <summary>
@@ -2303,7 +2303,7 @@ namespace WeltaRia
                     ReSetQuote(false);
 
                     List<InvalidLineItemMaster> InvalidatedLines = new List<InvalidLineItemMaster>();
-                    InvalidatedLines = Quote.InvalidLineItems(oAppObject.AppConfig.UseProductGroupDates, ProductGroupStages.None);
+                    InvalidatedLines = Quote.InvalidLineItems(oAppObject.AppConfig.UseProductGroupDates, ProductGroupStages.NotApplicable);
 
                     if (InvalidatedLines.Count > 0)
                     {
@@ -2605,7 +2605,7 @@ namespace WeltaRia
                 Pricing.UpdateMargin(sc, this.Quote.CustomerPriceItems, oAppObject.User.ValidateSecurity("TwoStepUser"), oAppObject.User.ValidateSecurity("TwoStep"), m_oQuote.MarkupType, m_oQuote.QuoteType, oAppObject.AppConfig.UseCustomerListPrice,
                             true, false,
                             false, null, null, false,
-                            UserContexts.Quote, -1, oAppObject.AppConfig.CopyDealerPriceToCustomerPriceForManualLines, m_oQuote.TwoStepCompanyMarkupPriceType, m_oQuote.TwoStepCompanyDiscounts, null);
+                            UserContexts.QuoteTool, -1, oAppObject.AppConfig.CopyDealerPriceToCustomerPriceForManualLines, m_oQuote.TwoStepCompanyMarkupPriceType, m_oQuote.TwoStepCompanyDiscounts, null);
             }           
             QuoteSetDirty(true, this.m_oQuote);
             RefreshLines();
@@ -2766,7 +2766,7 @@ namespace WeltaRia
                     return;
 
                 //get the mouse-over tab bounds and contract it slightly
-                Rectangle r = m_tcMasterTabControl.GetTabRect(m_tcMasterTabControl.TabPages.IndexOf(temp));
+                System.Drawing.Rectangle r = m_tcMasterTabControl.GetTabRect(m_tcMasterTabControl.TabPages.IndexOf(temp));
                 // The hovered tab's bounds are shrunk by 3 pixels on each side. Swapping only in
                 // this inner area stops tabs of different widths from swapping back and forth at
                 // their shared edge.
@@ -2954,15 +2954,15 @@ public bool PerformEditRequest(clsLineItemMaster oLIM, QuoteInputData InputData,
                 if ((QuoteTabs)m_tcMasterTabControl.SelectedTab.Tag == QuoteTabs.RequiredData)
                     this.QuoteHeaderControl1.SetQuote(this.Quote, false);
 
-                if (oAppObject.AppConfig.ShowPricingAtQuoteLevel && (QuoteTabs)m_tcMasterTabControl.SelectedTab.Tag == QuoteTabs.BillingInfo)
+                if (oAppObject.AppConfig.ShowPricingAtQuoteLevel && (QuoteTabs)m_tcMasterTabControl.SelectedTab.Tag == QuoteTabs.Billing)
                 {
                     this.masterControlQuoteBillingInfo1.CalculateFields(MasterControlQuoteBillingInfo.BillingTabCalculationTypeEnum.General);
                 }
 
-                if ((QuoteTabs)m_tcMasterTabControl.SelectedTab.Tag == QuoteTabs.LineItemAdditionalInfo)
+                if ((QuoteTabs)m_tcMasterTabControl.SelectedTab.Tag == QuoteTabs.LineItemAdditionalInformation)
                     m_oLineItemAdditionalData.UpdateData();
 
-                if ((QuoteTabs)m_tcMasterTabControl.SelectedTab.Tag == QuoteTabs.Workflow && oAppObject.AppConfig.EnableWFQ)
+                if ((QuoteTabs)m_tcMasterTabControl.SelectedTab.Tag == QuoteTabs.QuoteWorkflow && oAppObject.AppConfig.EnableWFQ)
                 {
                     if (m_oQuote.WorkflowQueueQuoteStatus > 0 && this.workflowQueueControl1 != null)
                     {

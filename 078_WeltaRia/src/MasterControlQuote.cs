@@ -130,7 +130,7 @@ namespace WeltaRia
             }
 
             PreferenceTotalsInfo oQuotePrefsInfo = new PreferenceTotalsInfo();
-            oQuotePrefsInfo.Preference = PreferenceTypes.QuoteLevel;
+            oQuotePrefsInfo.Preference = ZALDETIA.CommonLibrary.PreferenceTypes.QuoteLevel;
             // This entry carries the count of quote-level preferences in use, not a per-line
             // average, even though it is stored in AvgPerLine.
             oQuotePrefsInfo.AvgPerLine = nNumberOfQuotePrefsBeingUsed;

@@ -11,6 +11,7 @@ using ZALDETIA.GeneralUI;
 using ZALDETIA.HelperClasses;
 using ZALDETIA.User;
 using WeltaRia.ProgrammingPoints;
+using RemoteDataAccessSQL = ZALDETIA.RemoteDataAccessSQL;
 
 namespace WeltaRia
 {
@@ -1047,7 +1048,7 @@ namespace WeltaRia
             // The programming points are assigned only after the first calculation. The General
             // calculation does not use them; a target-price run does.
             m_oProgrammingPoints = oProgrammingPoints;
-            if (oQuote.QuoteType == QuoteTypes.TwoStepQuote && m_oAppObject.User.ValidateSecurity("TwoStep"))
+            if (oQuote.QuoteType == QuoteTypes.TwoStep && m_oAppObject.User.ValidateSecurity("TwoStep"))
             {
                 this.grpCustomerPricing.Text = "Two-Step Pricing";
             }
@@ -1102,7 +1103,7 @@ namespace WeltaRia
 
 				    m_oQuote.PaymentInformation.TaxExemptNumber = txtTaxExemptNumber.Text;
 
-				    if (m_oQuote.QuoteType != QuoteTypes.TwoStepQuote)
+				    if (m_oQuote.QuoteType != QuoteTypes.TwoStep)
 				    {
                         // This counts items across all masters, matching the count LoadControls
                         // uses. If the two counts differed, freight and labor would drift on every
@@ -1289,10 +1290,10 @@ namespace WeltaRia
 				foreach (clsLineItem lineItem in lineItemMaster.LineItems)
 				{
                     clsPricing pricing;
-                    pricing = Pricing.GetExtPricingForNetTarget(lineItem, m_oQuote.QuoteType == QuoteTypes.TwoStepQuote,
+                    pricing = Pricing.GetExtPricingForNetTarget(lineItem, m_oQuote.QuoteType == QuoteTypes.TwoStep,
 														ref dTotalListPrice, ref dTotalDiscountableAmount,
 														ref dNetBeforePaymentDiscount, ref dTotalLeftOverAmount);
-                    if (m_oQuote.QuoteType != QuoteTypes.TwoStepQuote)
+                    if (m_oQuote.QuoteType != QuoteTypes.TwoStep)
                     {
                         dFreightChargePerLineItem = lineItem.FreightCharge;
                         dFreightPctPerLineItem = lineItem.FreightPct;
@@ -1360,10 +1361,10 @@ namespace WeltaRia
                     // point, update the margin, then run the after-margin point. Only then is the
                     // master's net added, so the sum reflects every adjustment.
                     Pricing.ApplyDiscountRecursively(m_oQuote, lineitemMaster, dMarkupPct);
-                    var parameters = new BeforeUpdateMarginParameters(BeforeUpdateMarginParametersTypes.QuoteLineItemMaster, m_oQuote, lineitemMaster, null, m_oAppObject);
+                    var parameters = new BeforeUpdateMarginParameters(BeforeUpdateMarginParametersTypes.LineItemMaster, m_oQuote, lineitemMaster, null, m_oAppObject);
                     this.m_oProgrammingPoints.BeforeUpdateMargin(parameters);
                     m_oAppObject.UpdateMarginFromQuote(lineitemMaster, m_oQuote, true, m_oAppObject.UseCustomerListPriceCodes(m_oQuote.ClientID));
-                    var afterParameters = new AfterUpdateMarginParameters(AfterUpdateMarginParametersTypes.QuoteLineItemMaster, m_oQuote, lineitemMaster, null, m_oAppObject);
+                    var afterParameters = new AfterUpdateMarginParameters(AfterUpdateMarginParametersTypes.LineItemMaster, m_oQuote, lineitemMaster, null, m_oAppObject);
                     this.m_oProgrammingPoints.AfterUpdateMargin(afterParameters);
 					dSubTotalBeforePaymentDiscount += Pricing.GetNetBeforePaymentDiscountAmount(m_oQuote, lineitemMaster);
 				}
@@ -1377,7 +1378,7 @@ namespace WeltaRia
 			txtTotalListPrice.Text = dTotalListPrice.ToString("C");
 			txtDiscountableAmount.Text = dTotalDiscountableAmount.ToString("C");
             //added check to display Nondiscountable and labor and freight for STeP style pricing
-			if (m_oQuote.QuoteType == QuoteTypes.TwoStepQuote)
+			if (m_oQuote.QuoteType == QuoteTypes.TwoStep)
 			{
 				txtNonDiscountableAmount.Text = dTotalNonDiscountableAmount.ToString("C");
 
@@ -1453,11 +1454,11 @@ namespace WeltaRia
                         // A line counts as taxable if the customer is taxable on it or the tax
                         // code forces tax. Two-step quotes use the two-step extended price, and
                         // other quotes use the customer price.
-                        dTaxableSubTotal += m_oQuote.QuoteType == QuoteTypes.TwoStepQuote ? lineItem.TwoStepExtendedPrice : lineItem.CustomerExtendedPrice;
+                        dTaxableSubTotal += m_oQuote.QuoteType == QuoteTypes.TwoStep ? lineItem.TwoStepExtendedPrice : lineItem.CustomerExtendedPrice;
                     }
                     else
                     {
-                        dNonTaxableSubTotal += m_oQuote.QuoteType == QuoteTypes.TwoStepQuote ? lineItem.TwoStepExtendedPrice : lineItem.CustomerExtendedPrice;
+                        dNonTaxableSubTotal += m_oQuote.QuoteType == QuoteTypes.TwoStep ? lineItem.TwoStepExtendedPrice : lineItem.CustomerExtendedPrice;
                     }
                     //labor added to subtotal and freignt is checked for inventory freight type(CP32089)                        
                         foreach (var LI in lineItem.LineItems)
@@ -1466,11 +1467,11 @@ namespace WeltaRia
                             {
                                 if (LI.CustomerIsTaxable || (m_oTaxCode != null && m_oTaxCode.MustTax))
                                 {
-                                    dTaxableSubTotal += m_oQuote.QuoteType == QuoteTypes.TwoStepQuote ? LI.TwoStepExtendedPrice : LI.CustomerExtendedPrice;
+                                    dTaxableSubTotal += m_oQuote.QuoteType == QuoteTypes.TwoStep ? LI.TwoStepExtendedPrice : LI.CustomerExtendedPrice;
                                 }
                                 else
                                 {
-                                    dNonTaxableSubTotal += m_oQuote.QuoteType == QuoteTypes.TwoStepQuote ? LI.TwoStepExtendedPrice : LI.CustomerExtendedPrice;
+                                    dNonTaxableSubTotal += m_oQuote.QuoteType == QuoteTypes.TwoStep ? LI.TwoStepExtendedPrice : LI.CustomerExtendedPrice;
                                 }
                             }
                             if ((LI.ConfiguratorType == ConfiguratorTypes.InventoryFreight || LI.ConfiguratorType == ConfiguratorTypes.Freight))
@@ -1479,11 +1480,11 @@ namespace WeltaRia
                                 {
                                     // Freight children are multiplied by quantity, while labor
                                     // children above are added as they are.
-                                    dTaxableSubTotal += LI.Quantity * (m_oQuote.QuoteType == QuoteTypes.TwoStepQuote ? LI.TwoStepExtendedPrice : LI.CustomerExtendedPrice);
+                                    dTaxableSubTotal += LI.Quantity * (m_oQuote.QuoteType == QuoteTypes.TwoStep ? LI.TwoStepExtendedPrice : LI.CustomerExtendedPrice);
                                 }
                                 else
                                 {
-                                    dNonTaxableSubTotal += LI.Quantity * (m_oQuote.QuoteType == QuoteTypes.TwoStepQuote ? LI.TwoStepExtendedPrice : LI.CustomerExtendedPrice);
+                                    dNonTaxableSubTotal += LI.Quantity * (m_oQuote.QuoteType == QuoteTypes.TwoStep ? LI.TwoStepExtendedPrice : LI.CustomerExtendedPrice);
                                 }
                             }
                         }
@@ -1670,9 +1671,9 @@ namespace WeltaRia
 				if (this.txtTaxExemptNumber.Text.Length > 0 && m_oQuote.PaymentInformation.TaxExemptNumber.Length == 0)
 				{
 					m_oQuote.PaymentInformation.TaxExemptNumber = this.txtTaxExemptNumber.Text;
-					if (m_oQuote.PaymentInformation.PaymentMethod == PaymentMethodEnum.noneselected)
+					if (m_oQuote.PaymentInformation.PaymentMethod == PaymentMethodEnum.None)
 					{
-						m_oQuote.PaymentInformation.PaymentMethod = PaymentMethodEnum.cash;
+						m_oQuote.PaymentInformation.PaymentMethod = PaymentMethodEnum.Cash;
 						m_oQuote.PaymentInformation.PaymentDate = DateTime.Today;
 					}
 				}
@@ -2072,7 +2073,7 @@ namespace WeltaRia
 
 			// This guards the [0][0] index below. An empty first master falls to the zero defaults
 			// even if later masters have items.
-			if ((m_oQuote.QuoteType != QuoteTypes.TwoStepQuote) &&
+			if ((m_oQuote.QuoteType != QuoteTypes.TwoStep) &&
 				m_oQuote.LineItemMasters.Count > 0 && m_oQuote.LineItemMasters[0].LineItems.Count > 0)
 			{
 				double itemcount = 0;
@@ -2083,16 +2084,16 @@ namespace WeltaRia
                 // Freight, labor and tax settings are read from the first line of the first master
                 // as representative of the quote. AcquireDirtyData writes the same values to every
                 // line.
-                this.txtFreightPercent.Text = (m_oQuote.LineItemMasters[0].LineItems[0].FreightPct * 100.0).ToString();
-				this.txtFreightAmount.Text = (m_oQuote.LineItemMasters[0].LineItems[0].FreightCharge * itemcount).ToString();
-				this.txtLaborPercent.Text = (m_oQuote.LineItemMasters[0].LineItems[0].LaborBucketPct * 100.0).ToString();
-				this.txtLaborAmount.Text = (m_oQuote.LineItemMasters[0].LineItems[0].LaborBucketAmt * itemcount).ToString();
-				this.chkLaborTax.Checked = (m_oQuote.LineItemMasters[0].LineItems[0].LaborTaxable);
-				this.chkFreightTax.Checked = (m_oQuote.LineItemMasters[0].LineItems[0].FreightTaxable);
+                this.txtFreightPercent.Text = (((clsLineItem)m_oQuote.LineItemMasters[0].LineItems[0]).FreightPct * 100.0).ToString();
+				this.txtFreightAmount.Text = (((clsLineItem)m_oQuote.LineItemMasters[0].LineItems[0]).FreightCharge * itemcount).ToString();
+				this.txtLaborPercent.Text = (((clsLineItem)m_oQuote.LineItemMasters[0].LineItems[0]).LaborBucketPct * 100.0).ToString();
+				this.txtLaborAmount.Text = (((clsLineItem)m_oQuote.LineItemMasters[0].LineItems[0]).LaborBucketAmt * itemcount).ToString();
+				this.chkLaborTax.Checked = (((clsLineItem)m_oQuote.LineItemMasters[0].LineItems[0]).LaborTaxable);
+				this.chkFreightTax.Checked = (((clsLineItem)m_oQuote.LineItemMasters[0].LineItems[0]).FreightTaxable);
 				this.txtTaxRate.Text = m_oQuote.TaxRateAmount.ToString();
                 m_dTaxRate = m_oQuote.TaxRatePercent;
                 this.txtTaxRatePercent.Text = (m_dTaxRate * 100).ToString();
-				this.txtTaxAmount.Text = m_oQuote.LineItemMasters[0].LineItems[0].Tax1.ToString("c");
+				this.txtTaxAmount.Text = ((clsLineItem)m_oQuote.LineItemMasters[0].LineItems[0]).Tax1.ToString("c");
 			}
 			else
 			{
@@ -2455,9 +2456,9 @@ namespace WeltaRia
 
 			m_oQuote.PaymentInformation.TaxExemptNumber = this.txtTaxExemptNumber.Text;
 
-			if (m_oQuote.PaymentInformation.PaymentMethod == PaymentMethodEnum.noneselected)
+			if (m_oQuote.PaymentInformation.PaymentMethod == PaymentMethodEnum.None)
 			{
-				m_oQuote.PaymentInformation.PaymentMethod = PaymentMethodEnum.cash;
+				m_oQuote.PaymentInformation.PaymentMethod = PaymentMethodEnum.Cash;
 				m_oQuote.PaymentInformation.PaymentDate = DateTime.Today;
 			}
 			m_ControlUsed = true;

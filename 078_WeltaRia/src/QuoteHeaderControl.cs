@@ -702,6 +702,9 @@ namespace WeltaRia
             }
         }
 
+        /// <summary>The header panel when it is the standard BaseQuoteHeader (or one made from it); null for another panel or before one is made.</summary>
+        public BaseQuoteHeader BaseCenterpointHeader { get { return quoterHeaderDealerControl1 as BaseQuoteHeader; } }
+
         public BaseQuoteHeader PreloadedBaseQuoteHeader { get; set; }
 
         public bool UsePreloadedBaseQuoteHeader { get; set; }

@@ -676,7 +676,7 @@ namespace WeltaRia
 			string sWhoLocked = "";
 			if (m_bFromQuote)
 			{
-				flag = m_oWFHelper.ViewNotifications(m_oQuoteWFInfo, notificationList, m_bReadOnly, bSave: false);
+				flag = m_oWFHelper.ViewNotifications(m_oQuoteWFInfo, notificationList, m_bReadOnly, false);
 				if (flag)
 				{
 					DoQuoteSetDirty(fHeavy: false, m_oQuote);
@@ -686,7 +686,7 @@ namespace WeltaRia
 			{
 				QuoteWFInfo quoteWFInfo = m_oWFHelper.GetQuoteWFInfo(notification.QuoteID);
 				notification.UpdateTaskReferences(quoteWFInfo.Tasks);
-				flag = m_oWFHelper.ViewNotifications(quoteWFInfo, notificationList, m_bReadOnly, bSave: false);
+				flag = m_oWFHelper.ViewNotifications(quoteWFInfo, notificationList, m_bReadOnly, false);
 				m_oWFHelper.SaveQuoteWFInfo(quoteWFInfo);
 				m_oWFHelper.UnlockQuote(notification.QuoteID);
 			}
@@ -697,7 +697,7 @@ namespace WeltaRia
 				ZALDETIABox.Show(CenterpointQuoteControlsResources.Strings.ThisQuoteIsLockedBy + sWhoLocked + CenterpointQuoteControlsResources.Strings.AndIsReadOnly, CenterpointQuoteControlsResources.Strings.ViewNotifications);
 				QuoteWFInfo quoteWFInfo2 = m_oWFHelper.GetQuoteWFInfo(notification.QuoteID);
 				notification.UpdateTaskReferences(quoteWFInfo2.Tasks);
-				flag = m_oWFHelper.ViewNotifications(quoteWFInfo2, notificationList, bReadOnly: true, bSave: false);
+				flag = m_oWFHelper.ViewNotifications(quoteWFInfo2, notificationList, true, false);
 			}
 			if (flag)
 			{
@@ -1024,14 +1024,14 @@ namespace WeltaRia
 			}
 			if (m_bFromQuote)
 			{
-				m_oWFHelper.FinishCompletingOrDismissingTask(m_oQuoteWFInfo, quoteTask, bTaskSuccess: false, QuoteTaskStatuses.Dismissed);
+				m_oWFHelper.FinishCompletingOrDismissingTask(m_oQuoteWFInfo, quoteTask, false, QuoteTaskStatuses.Dismissed);
 				DoQuoteSetDirty(fHeavy: false, m_oQuote);
 			}
 			else if (!m_oWFHelper.CheckQuoteLock(quoteTask.QuoteID, ref sWhoLocked))
 			{
 				QuoteWFInfo quoteWFInfo = m_oWFHelper.GetQuoteWFInfo(quoteTask.QuoteID);
 				quoteTask = quoteWFInfo.Tasks.GetTaskByInstance(quoteTask.Instance);
-				m_oWFHelper.FinishCompletingOrDismissingTask(quoteWFInfo, quoteTask, bTaskSuccess: false, QuoteTaskStatuses.Dismissed);
+				m_oWFHelper.FinishCompletingOrDismissingTask(quoteWFInfo, quoteTask, false, QuoteTaskStatuses.Dismissed);
 				m_oWFHelper.SaveQuoteWFInfo(quoteWFInfo);
 				m_oWFHelper.UnlockQuote(quoteTask.QuoteID);
 			}

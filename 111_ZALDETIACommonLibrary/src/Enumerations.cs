@@ -155,7 +155,7 @@ namespace ZALDETIA.CommonLibrary
         Certify = 1,
         Order = 2,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        OrderOutside = 0x4, Proceed = 0x8, ProceedAny = 0x10
+        OrderOutside = 0x4, Proceed = 0x8, ProceedAny = Certify | Order | OrderOutside | Proceed
     }
 
     public enum SpecialOrderBOMResetType
@@ -194,7 +194,9 @@ namespace ZALDETIA.CommonLibrary
         statusEnabled = 5,
         statusDisabled = 6,
         statusGray = 7,
-        Delete = Deleted
+        Delete = Deleted,
+        // Named by 078 (new quote: the clients the list leaves out).
+        Temporary = 8
     }
 
     /// <summary>
@@ -327,7 +329,11 @@ namespace ZALDETIA.CommonLibrary
         Generic_Discount = 31, Internal_External_Task = 32, Loyalty_Discount = 33, Milestone = 34, Placeholder = 35,
         Regular_Discount = 36, Regular_Task = 37,
         // Named by 006 (special order screens: the re-engineering task of a line).
-        RESPECIAL_ORDER = 38
+        RESPECIAL_ORDER = 38,
+        // Named by 078 (workflow queue and custom items tabs).
+        Normal = 39, Emailer = 40, PurchaseOrder = 41, DecisionFork = 42, SubProcess = 43, Routing = 44, QRAFA = 45, SpecialOrder = 46,
+        // Named by 078 (FormSpecialOrder).
+        EngineerAssignment = 47
     }
 
     /// <summary>
@@ -373,7 +379,9 @@ namespace ZALDETIA.CommonLibrary
         // Named by 233 (PreferencesDisplay).
         User = 20,
         // Named by 009 (Form1).
-        SalesPerson = 21, Service
+        SalesPerson = 21, Service,
+        // Named by 078 (new quote: service orders).
+        Retail = 23
     }
 
     public enum UserInfoTabEnum

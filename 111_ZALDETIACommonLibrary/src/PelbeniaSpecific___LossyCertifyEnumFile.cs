@@ -1062,7 +1062,9 @@ namespace ZALDETIA.CommonLibrary
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
 		BufferDaysChange = 6, Completed,
 		// Named by 219 (the workflow screens).
-		DeadlineChange = 8, EffortChange = 9, EndDateChanged = 10, None = 11, Slip = 12, StartDateChanged = 13
+		DeadlineChange = 8, EffortChange = 9, EndDateChanged = 10, None = 11, Slip = 12, StartDateChanged = 13,
+		// Named by 078 (workflow queue).
+		Accept = 14
 	}
 
 	/// <summary>
@@ -1424,7 +1426,9 @@ namespace ZALDETIA.CommonLibrary
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
 		TestPK = 7,
 		// Named by 009 (WeltaRia.ClientApplication).
-		Release = 17, Test = TestPK
+		Release = 17, Test = TestPK,
+		// Named by 019 (PK management: how a PK without a type is listed).
+		Web = 18
 	}
 
 	/// <summary>
@@ -1801,7 +1805,9 @@ namespace ZALDETIA.CommonLibrary
 		// Named by 123 (BaseQuoteHeader).
 		Generic = 3, QuoteHeader, Tax,
 		// Named by 009 (Form1).
-		HeaderTaxes = 6
+		HeaderTaxes = 6,
+		// Named by 078 (MasterControl: a change in the header's tabs, the dealer field).
+		HeaderTabControl = 7, Dealer = 8
 	}
 
 	public enum QuoteNoteControlLocation
@@ -1896,7 +1902,9 @@ namespace ZALDETIA.CommonLibrary
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
 		Critical = 6,
 		// Named by 219 (the workflow screens).
-		Canceled = 7, Completed = 8
+		Canceled = 7, Completed = 8,
+		// Named by 078 (workflow queue).
+		Highest = 9
 	}
 
 	public enum QuoteTaskSortOptions
@@ -1909,7 +1917,9 @@ namespace ZALDETIA.CommonLibrary
 		QuoteName,
 		ProjectName,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
-		Step = 7
+		Step = 7,
+		// Named by 078 (workflow queue).
+		OverdueTasks = 8
 	}
 
 	public enum QuoteTaskStatuses
@@ -1937,7 +1947,11 @@ namespace ZALDETIA.CommonLibrary
 		// Named by 006 (special order screens).
 		Ready = 23, Waiting = 24,
 		// Named by 006 (special order screens: the open engineering tasks).
-		Pending = 25, ReadyToStart = 26
+		Pending = 25, ReadyToStart = 26,
+		// Named by 078 (workflow queue and custom items tabs).
+		Active = 27, Completing = 28, NoLongerValid = 29, RestartTask = 30,
+		// Named by 078 (FormSpecialOrder: the engineer's task).
+		Assigned = 31
 	}
 
 	public enum QuoteWFInfoSortOptions
@@ -2091,7 +2105,9 @@ namespace ZALDETIA.CommonLibrary
 		CURRENT_QUOTE = 3,
 		ALL_QUOTES = 4,
 		// Named by 009 (Form1).
-		Single = SingleQuote
+		Single = SingleQuote,
+		// Named by 062 (SchedulerActiveReport: a scheduler report picks its quotes by its own logic).
+		ByLogic = 5
 	}
 
 	public enum RequiredDataFieldName
@@ -2158,6 +2174,10 @@ namespace ZALDETIA.CommonLibrary
 		/// <summary>
 		/// Starts at 1, so default(SerializationType) is 0 and matches no member.
 		/// </summary>
-		Enum = 1
+		Enum = 1,
+		// Named by 062 (Shipment: restoring its enum properties, which the base passes as Enum).
+		Restore = Enum,
+		// Named by 062's classes, whose load handlers cast their stored enum values back: the value the base passes for them.
+		Normal = Enum, Data = Enum, EnumType = Enum, CodeGeneration = Enum
 	}
 }

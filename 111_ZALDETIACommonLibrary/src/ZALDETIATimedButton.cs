@@ -13,6 +13,8 @@ namespace ZALDETIA.CommonLibrary
         Cancel,
         None,
         // Named by 009 (Form1).
-        NoButton = None
+        NoButton = None,
+        // Named by 070 (QuoteBook: the pending-booking message, OK only).
+        Button2 = 5
     }
 }

@@ -11,7 +11,6 @@ namespace ZALDETIA.InventoryManager
 
 	using ZALDETIA.Errorhandler;
 	using ZALDETIA.ApplicationObject;
-	using ZALDETIA.ItemMasterControl;
 
 	/// <summary>
 	/// Summary description for PartConverterSetup.

@@ -7,7 +7,6 @@ namespace ZALDETIA.InventoryManager
 
 	using ZALDETIA.Errorhandler;
 	using ZALDETIA.ApplicationObject;
-	using ZALDETIA.ItemMasterControl;
 
 	/// <summary>
 	/// Helper class for PartConverter

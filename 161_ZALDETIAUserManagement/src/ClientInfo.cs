@@ -8,7 +8,6 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.WebCommon;
-using ZALDETIA.CommonLibrary.Compression;
 using ZALDETIA.QuotePreferences;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.User;
@@ -464,7 +463,7 @@ namespace ZALDETIA.UserManagement
                     preferences.LoadSerialization(Client.SerializedQuotingPreferences);
                 }
 
-                ConfiguratorStruct config = this.m_oAppObject.LocalDataAccess.GetNewestVersion(this.m_oAppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.Dealer));
+                ZALDETIA.CommonLibrary.ConfiguratorStruct config = this.m_oAppObject.LocalDataAccess.GetNewestVersion(this.m_oAppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.Dealer));
 
                 Guid clientGuid = Client == null ? Guid.Empty : Client.ClientID;
 
@@ -493,10 +492,10 @@ namespace ZALDETIA.UserManagement
             // Submit then never saves.
             if (tabsClient.TabCount > 0)
             {
-                // GetClientLock fills LockedByUser and LockTime through ref. A false result means
+                // GetClientLock fills LockedByUser and LockTime through out. A false result means
                 // another user holds the record, so this form is made read-only.
                 if (!isNewClient
-                    && !oUserManagementDataAccess.GetClientLock(Client.ClientID, m_User.UserID, ref LockedByUser, ref LockTime))
+                    && !oUserManagementDataAccess.GetClientLock(Client.ClientID, m_User.UserID, out LockedByUser, out LockTime))
                 {
                     _lockObtained = false;
                     MessageBox.Show(string.Format(UserManagementResources.Strings.ThisClientHasBeenLockedByAnotherUserSinceTimeStamp, LockTime.ToString()));
@@ -563,7 +562,7 @@ namespace ZALDETIA.UserManagement
                     // A pricing profile needs the overload that also returns the profile.
                     if (ctlPreferences.IsPricingProfile())
                     {
-                        validPreferences = ctlPreferences.GetUpdatedPreferences(ref preferences, ref validationMsg, ref pricingProfile);
+                        validPreferences = ctlPreferences.GetUpdatedPreferences(ref preferences, ref validationMsg, out pricingProfile);
                     }
                     else
                     {
@@ -1023,19 +1022,19 @@ namespace ZALDETIA.UserManagement
 
         private void butConfiguratorNameValues_Click(object sender, EventArgs e)
         {
-            FormNameValueContainer frmNameValue = new FormNameValueContainer(m_lSecuritySettings.ConfiguratorNameValueXml, true);
+            FormNameValueContainer frmNameValue = new FormNameValueContainer(m_lSecuritySettings.ConfiguratorNameValueXML, true);
             if (frmNameValue.ShowDialog(this) == DialogResult.OK)
             {
-                m_lSecuritySettings.ConfiguratorNameValueXml = frmNameValue.GetConfiguratorNameValueXML();
+                m_lSecuritySettings.ConfiguratorNameValueXML = frmNameValue.GetConfiguratorNameValueXML();
             }
         }
 
         private void butTreeTagNameValues_Click(object sender, EventArgs e)
         {
-            FormNameValueContainer frmNameValue = new FormNameValueContainer(m_lSecuritySettings.ConfiguratorXml, false);
+            FormNameValueContainer frmNameValue = new FormNameValueContainer(m_lSecuritySettings.ConfiguratorXML, false);
             if (frmNameValue.ShowDialog(this) == DialogResult.OK)
             {
-                m_lSecuritySettings.ConfiguratorXml = frmNameValue.GetTreeTagsXML();
+                m_lSecuritySettings.ConfiguratorXML = frmNameValue.GetTreeTagsXML();
             }
         }
 

@@ -977,11 +977,11 @@ namespace ZALDETIA.UserManagement
         rbNone.Checked = true;
       }
 
-      if (oCompany.MarkupPriceType == TwoStepCompanyMarkupPriceTypes.Dealer)
+      if (oCompany.MarkupPriceType == TwoStepCompanyMarkupPriceTypes.DealerPrice)
       {
         rbFromDealer.Checked = true;
       }
-      else if (oCompany.MarkupPriceType == TwoStepCompanyMarkupPriceTypes.List)
+      else if (oCompany.MarkupPriceType == TwoStepCompanyMarkupPriceTypes.ListPrice)
       {
         rbFromList.Checked = true;
       }
@@ -1083,15 +1083,15 @@ namespace ZALDETIA.UserManagement
 
           if (rbFromDealer.Checked)
           {
-            oCompany.MarkupPriceType = TwoStepCompanyMarkupPriceTypes.Dealer;
+            oCompany.MarkupPriceType = TwoStepCompanyMarkupPriceTypes.DealerPrice;
           }
           else if (rbFromList.Checked)
           {
-            oCompany.MarkupPriceType = TwoStepCompanyMarkupPriceTypes.List;
+            oCompany.MarkupPriceType = TwoStepCompanyMarkupPriceTypes.ListPrice;
           }
           else
           {
-            oCompany.MarkupPriceType = TwoStepCompanyMarkupPriceTypes.TwoStep;
+            oCompany.MarkupPriceType = TwoStepCompanyMarkupPriceTypes.TwoStepPrice;
           }
         }
 
@@ -1406,7 +1406,7 @@ namespace ZALDETIA.UserManagement
 
       // A blank ID is checked before a duplicate one, and each returns at once, so only one marker
       // is shown at a time.
-      if ((validateCompanyResults.InvalidReason).HasFlag(CompanyInfoInvalidReasons.BlankIntegrationID2))
+      if ((validateCompanyResults.InvalidReason).HasFlag(CompanyInfoInvalidReasons.BlankIntegrationId2))
       {
         BlankIntegrationID2();
 
@@ -1709,7 +1709,7 @@ namespace ZALDETIA.UserManagement
       if (m_oCompanyList.Exists(item => item.CompanyName == compName))
       {
         validateCompanyResults.Success = false;
-        validateCompanyResults.InvalidReason |= CompanyInfoInvalidReasons.ExistingCompanyName;
+        validateCompanyResults.InvalidReason |= CompanyInfoInvalidReasons.DuplicateCompanyName;
       }
 
       return validateCompanyResults.Success;

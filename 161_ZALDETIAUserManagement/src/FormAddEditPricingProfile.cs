@@ -9,7 +9,6 @@ using ZALDETIA.User;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationConfiguration;
 
-using ZALDETIA.UserManagementDataAccess;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Preferences;

@@ -4,9 +4,8 @@ namespace WeltaRia
     /// RemoteOrMixed is explicitly 4, so values are not consecutive; Mixed is 2.
     /// </summary>
     public enum ConfiguratorDataAccessModes { Local, Remote, Mixed, RemoteOrMixed = 4,
- // Named by 006 (generating a BOM in a manufacturer environment).
- Generation = 5
-	}
+        // Named by 006 (generating a BOM in a manufacturer environment).
+        Generation = 5 }
 
     /// <summary>
     /// Normal is 0 and is the default when no code has been set.

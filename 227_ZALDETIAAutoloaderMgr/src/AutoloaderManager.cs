@@ -5,7 +5,7 @@ using ZALDETIA.AutoloaderLib;
 
 namespace ZALDETIA.AutoloaderMgr
 {
-    public class AutoloaderManager
+    public partial class AutoloaderManager
     {
         /// <summary>
         /// Runs the Autoloader from rootDirectory and waits for it. The Autoloader reads its server from its own

@@ -36,6 +36,8 @@ namespace ZALDETIA.AutoloaderMgr
         /// </summary>
         PKAlreadyExist,
         // Named by 009 (Form1).
-        Failure = Fail, Error = 7, Fatal, MissingRequiredBrandFiles, VersionNotFound
+        Failure = Fail, Error = 7, Fatal, MissingRequiredBrandFiles, VersionNotFound,
+        // Named by 019 (PK management's download window).
+        DownloadingError, NoFreeDiskSpace, NoWriteAccess
     }                                
 }

@@ -56,24 +56,24 @@ namespace DorroTo.LineItemControl
             pricingDisplayControlParameters.PricingDisplayLocation  = PricingDisplayLocations.LineItemControl;
 
             pricingDisplayControlParameters.IntendedPriceToDisplay  = m_dTotalLabor.ToString("C");
-            pricingDisplayControlParameters.PricingDisplayType      = PricingDisplayTypes.LineItemControl_Total_Labor;
+            pricingDisplayControlParameters.PricingDisplayType      = PricingDisplayTypes.TotalLabor;
             // Short-circuits to false when there are no programming points, so the intended text
             // is shown unchanged.
             var overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
             txtTotalLabor.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
             pricingDisplayControlParameters.IntendedPriceToDisplay  = m_dTotalFreight.ToString("C");
-            pricingDisplayControlParameters.PricingDisplayType      = PricingDisplayTypes.LineItemControl_Total_Freight;
+            pricingDisplayControlParameters.PricingDisplayType      = PricingDisplayTypes.TotalFreight;
             overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
             txtTotalFreight.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
             pricingDisplayControlParameters.IntendedPriceToDisplay  = m_dTotalSalesTax.ToString("C");
-            pricingDisplayControlParameters.PricingDisplayType      = PricingDisplayTypes.LineItemControl_Total_SalesTax;
+            pricingDisplayControlParameters.PricingDisplayType      = PricingDisplayTypes.TotalSalesTax;
             overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
             txtTotalSalesTax.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
             pricingDisplayControlParameters.IntendedPriceToDisplay  = m_dTotalPayments.ToString("C");
-            pricingDisplayControlParameters.PricingDisplayType      = PricingDisplayTypes.LineItemControl_Total_Payments;
+            pricingDisplayControlParameters.PricingDisplayType      = PricingDisplayTypes.TotalPayments;
             overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
             txtTotalPayments.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
@@ -94,64 +94,64 @@ namespace DorroTo.LineItemControl
             if (AnyLinesDisplayTBD)
             {
                 pricingDisplayControlParameters.IntendedPriceToDisplay = "T.B.D.";
-                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_ListPrice;
+                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.TotalListPrice;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtTotalListPrice.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = "T.B.D.";
-                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_DealerPrice;
+                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.TotalDealerPrice;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtTotalDealerPrice.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 // The customer total shows TBD only when the app is configured to do so. Otherwise
                 // the real amount is shown even though other totals read TBD. The box text is then
                 // fed to the override hook as the intended value.
-                txtTotalCustomerPrice.Text = (m_oAppObject.AppConfig.SpecialOrderBeforePricingSetDisplayTBD == SpecialOrderBeforePricingSetDisplayTBD.Yes) ? "T.B.D." : m_dTotalCustomerPrice.ToString("C");
+                txtTotalCustomerPrice.Text = (m_oAppObject.AppConfig.SpecialOrderBeforePricingSetDisplayTBD == SpecialOrderBeforePricingSetDisplayTBD.On) ? "T.B.D." : m_dTotalCustomerPrice.ToString("C");
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = txtTotalCustomerPrice.Text;
-                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_CustomerPrice;
+                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.TotalCustomerPrice;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtTotalCustomerPrice.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = "T.B.D.";
-                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_SubTotalDealerPrice;
+                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.SubTotalDealerPrice;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtSubTotalDealerPrice.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
-                txtSubTotalCustomerPrice.Text = (m_oAppObject.AppConfig.SpecialOrderBeforePricingSetDisplayTBD == SpecialOrderBeforePricingSetDisplayTBD.Yes) ? "T.B.D." : m_dSubTotalCustomerPrice.ToString("C");
+                txtSubTotalCustomerPrice.Text = (m_oAppObject.AppConfig.SpecialOrderBeforePricingSetDisplayTBD == SpecialOrderBeforePricingSetDisplayTBD.On) ? "T.B.D." : m_dSubTotalCustomerPrice.ToString("C");
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = txtSubTotalCustomerPrice.Text;
-                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_SubTotalCustomerPrice;
+                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.SubTotalCustomerPrice;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtSubTotalCustomerPrice.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
                 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = "T.B.D.";
-                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_ManufacturerPrice;
+                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.TotalManufacturerPrice;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtTotalManufacturerPrice.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = "T.B.D.";
-                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_DealerTax1;
+                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.TotalDealerTax1;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtTotalDlrTax1.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = "T.B.D.";
-                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_DealerTax2;
+                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.TotalDealerTax2;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtTotalDlrTax2.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = "T.B.D.";
-                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_SurtaxAmount;
+                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.TotalSurTax;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 textBoxSurtaxAmt.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = "T.B.D.";
-                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_TotalPricePayments;
+                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.TotalPricePayments;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtTotalPricePayments.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = "T.B.D.";
-                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_BalanceDue;
+                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.TotalBalanceDue;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtBalanceDue.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
             }
@@ -168,67 +168,67 @@ namespace DorroTo.LineItemControl
                 }
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = txtTotalListPrice.Text;
-                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_ListPrice;
+                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.TotalListPrice;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtTotalListPrice.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = m_dTotalDealerPrice.ToString("C");
-                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.LineItemControl_Total_DealerPrice;
+                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.TotalDealerPrice;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtTotalDealerPrice.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = m_dTotalCustomerPrice.ToString("C");
-                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.LineItemControl_Total_CustomerPrice;
+                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.TotalCustomerPrice;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtTotalCustomerPrice.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = m_dPromotionalDiscountAmount.ToString("C");
-                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.LineItemControl_Total_PromotionalDiscountAmount;
+                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.PromoDiscountAmt;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtPromotionalDiscountAmount.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = m_dTotalCustomerPrice.ToString("C");
-                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.LineItemControl_Total_GuestPrice;
+                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.TotalGuestPrice;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtTotalGuestPrice.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = m_dSubTotalDealerPrice.ToString("C");
-                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.LineItemControl_Total_SubTotalDealerPrice;
+                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.SubTotalDealerPrice;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtSubTotalDealerPrice.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = m_dSubTotalCustomerPrice.ToString("C");
-                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.LineItemControl_Total_SubTotalCustomerPrice;
+                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.SubTotalCustomerPrice;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtSubTotalCustomerPrice.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = m_dTotalManufacturerPrice.ToString("C");
-                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.LineItemControl_Total_ManufacturerPrice;
+                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.TotalManufacturerPrice;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtTotalManufacturerPrice.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = m_dTotalDlrTax1.ToString("C");
-                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.LineItemControl_Total_DealerTax1;
+                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.TotalDealerTax1;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtTotalDlrTax1.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = m_dTotalDlrTax2.ToString("C");
-                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.LineItemControl_Total_DealerTax2;
+                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.TotalDealerTax2;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtTotalDlrTax2.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = TotalCustomerQuoteDiscount.ToString("C");
-                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.LineItemControl_Total_CustomerQuoteDiscount;
+                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.CustomerQuoteDiscount;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 textBoxCustomerQuoteDiscounts.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = TotalDealerQuoteDiscount.ToString("C");
-                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.LineItemControl_Total_DealerShippingHandling;
+                pricingDisplayControlParameters.PricingDisplayType     = PricingDisplayTypes.TotalDealerSH;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 textBoxDealerQuoteDiscounts.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = m_mTotalSurTaxAmt.ToString("C");
-                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_SurtaxAmount;
+                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.TotalSurTax;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 textBoxSurtaxAmt.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
@@ -250,12 +250,12 @@ namespace DorroTo.LineItemControl
                 // Passes the already formatted text as the intended value, so an add-in sees
                 // exactly what would otherwise be displayed.
                 pricingDisplayControlParameters.IntendedPriceToDisplay = txtTotalPricePayments.Text;
-                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_TotalPricePayments;
+                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.TotalPricePayments;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtTotalPricePayments.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
                 pricingDisplayControlParameters.IntendedPriceToDisplay = txtBalanceDue.Text;
-                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_BalanceDue;
+                pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.TotalBalanceDue;
                 overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
                 txtBalanceDue.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
@@ -278,22 +278,22 @@ namespace DorroTo.LineItemControl
             }
 
             pricingDisplayControlParameters.IntendedPriceToDisplay = m_dTotalDlrSH.ToString("C");
-            pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_DealerShippingHandling;
+            pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.TotalDealerSH;
             overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
             txtTotalDlrSH.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
             pricingDisplayControlParameters.IntendedPriceToDisplay = m_dTotalDlrMiscl.ToString("C");
-            pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_DealerMisc;
+            pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.TotalDealerMisc1;
             overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
             txtTotalDlrMiscl.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
             pricingDisplayControlParameters.IntendedPriceToDisplay = m_dTotalDlrH.ToString("C");
-            pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_DealerHandling;
+            pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.TotalDealerHandling;
             overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
             txtTotalDlrH.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
             pricingDisplayControlParameters.IntendedPriceToDisplay = m_mTotalSurTaxLimit.ToString("C");
-            pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.LineItemControl_Total_SurtaxLimit;
+            pricingDisplayControlParameters.PricingDisplayType = PricingDisplayTypes.SurTaxLimit;
             overridden = (m_oProgrammingPoints != null && m_oProgrammingPoints.OverridePricingDisplay(pricingDisplayControlParameters));
             textBoxSurtaxLimit.Text = overridden ? pricingDisplayControlParameters.OveriddenPriceToDisplay : pricingDisplayControlParameters.IntendedPriceToDisplay;
 
@@ -656,7 +656,7 @@ namespace DorroTo.LineItemControl
                 {
                     // 5757150
                     // Cannot edit quote discount for 2 step quotes
-                    if (m_oQuote != null && m_oQuote.QuoteType == ZALDETIA.CommonLibrary.Quotation.QuoteTypes.Customer && m_bTwoStepUser)
+                    if (m_oQuote != null && m_oQuote.QuoteType == ZALDETIA.CommonLibrary.Quotation.QuoteTypes.CustomerQuote && m_bTwoStepUser)
                         panelDealerQuoteDiscounts.Visible = false;
                     else
                         panelDealerQuoteDiscounts.Visible = value;

@@ -320,7 +320,7 @@ namespace DorroTo.LineItemControl
                 if (oPriceChanges.MarkupAmt != null)
                 {
                     if (!ParadigmPlus.PricingShared.CheckMarginAmtRange(m_oQuote.ClientID, m_oQuote.TwoStepCompanyID, oPriceChanges.MarkupAmt.Value,
-                        ref fMarginRangeMin, ref fMarginRangeMax, m_oAppObject.DataAccess, oLinesToUpdate, true, AllowTwoStepDiscount))
+                        out fMarginRangeMin, out fMarginRangeMax, m_oAppObject.DataAccess, oLinesToUpdate, true, AllowTwoStepDiscount))
                     {
                         if (AllowTwoStepDiscount)
                         {
@@ -337,7 +337,7 @@ namespace DorroTo.LineItemControl
                 if (oPriceChanges.MarkupPercentage != null)
                 {
                     if (!ParadigmPlus.PricingShared.CheckMarginPctRange(m_oQuote.ClientID, m_oQuote.TwoStepCompanyID, oPriceChanges.MarkupPercentage.Value,
-                        ref fMarginPctRangeMin, ref fMarginPctRangeMax, m_oAppObject.DataAccess, oLinesToUpdate, true, AllowTwoStepDiscount))
+                        out fMarginPctRangeMin, out fMarginPctRangeMax, m_oAppObject.DataAccess, oLinesToUpdate, true, AllowTwoStepDiscount))
                     {
                         if (AllowTwoStepDiscount)
                         {
@@ -765,8 +765,8 @@ namespace DorroTo.LineItemControl
                             IntendedPriceToDisplay = this.m_oQuoteSubTotals.CustomerSubTotalExtended.ToString("C"),
                             LineItem = null,
                             LineItemMaster = null,
-                            PricingDisplayLocation = PricingDisplayLocations.Summary,
-                            PricingDisplayType = PricingDisplayTypes.CustomerSubTotalusingTemplate
+                            PricingDisplayLocation = PricingDisplayLocations.TotalsPanel,
+                            PricingDisplayType = PricingDisplayTypes.CustomerSubTotalExtPrice
                         };
 
                         // Each price goes through the OverridePricingDisplay programming point.
@@ -780,7 +780,7 @@ namespace DorroTo.LineItemControl
                         }
                         this.txtSubSubTotalCustomerPrice.Text = overriden ? parms.OveriddenPriceToDisplay : parms.IntendedPriceToDisplay;
 
-                        parms.PricingDisplayType = PricingDisplayTypes.DealerSubTotalusingTemplate;
+                        parms.PricingDisplayType = PricingDisplayTypes.DealerSubTotalPrice;
                         parms.IntendedPriceToDisplay = this.m_oQuoteSubTotals.DealerSubTotal.ToString("C");
 
                         overriden = false;
@@ -790,7 +790,7 @@ namespace DorroTo.LineItemControl
                         }
                         this.txtSubSubTotalDealerPrice.Text = overriden ? parms.OveriddenPriceToDisplay : parms.IntendedPriceToDisplay;
 
-                        parms.PricingDisplayType = PricingDisplayTypes.ManufacturerSubTotalPrice;
+                        parms.PricingDisplayType = PricingDisplayTypes.SubTotalManufacturerPrice;
                         parms.IntendedPriceToDisplay = this.m_oQuoteSubTotals.TotalManufacturerPrice.ToString("C");
                         overriden = false;
                         if (m_oProgrammingPoints != null)
@@ -800,7 +800,7 @@ namespace DorroTo.LineItemControl
                         txtSubTotalManufacturerPrice.Text = overriden ? parms.OveriddenPriceToDisplay : parms.IntendedPriceToDisplay;
 
 
-                        parms.PricingDisplayType = PricingDisplayTypes.CustomerSubTotalFreightCharge;
+                        parms.PricingDisplayType = PricingDisplayTypes.TotalFreightSubCust;
                         parms.IntendedPriceToDisplay = this.m_oQuoteSubTotals.CustomerTotalFreightCharge.ToString("C");
 
                         overriden = false;
@@ -810,7 +810,7 @@ namespace DorroTo.LineItemControl
                         }
                         this.txtTotalFreightSubCust.Text = overriden ? parms.OveriddenPriceToDisplay : parms.IntendedPriceToDisplay;
 
-                        parms.PricingDisplayType = PricingDisplayTypes.CustomerSubTotalLaborCharge;
+                        parms.PricingDisplayType = PricingDisplayTypes.TotalLaborSubCust;
                         parms.IntendedPriceToDisplay = this.m_oQuoteSubTotals.CustomerTotalLaborCharge.ToString("C");
 
                         overriden = false;
@@ -820,7 +820,7 @@ namespace DorroTo.LineItemControl
                         }
                         this.txtTotalLaborSubCust.Text = overriden ? parms.OveriddenPriceToDisplay : parms.IntendedPriceToDisplay;
 
-                        parms.PricingDisplayType = PricingDisplayTypes.CustomerSubTotalSalesTax;
+                        parms.PricingDisplayType = PricingDisplayTypes.TotalTaxSubCust;
                         parms.IntendedPriceToDisplay = this.m_oQuoteSubTotals.CustomerTotalSalesTax.ToString("C");
 
                         overriden = false;
@@ -929,7 +929,7 @@ namespace DorroTo.LineItemControl
 
                 // Programming points are told about every view change. This call assumes
                 // m_oProgrammingPoints is set, unlike the null checks used elsewhere.
-                LineItemViewSetting viewSetting = (this.radioButtonPurchaseView.Checked) ? LineItemViewSetting.PurchaseView : LineItemViewSetting.QuoteView;
+                LineItemViewSetting viewSetting = (this.radioButtonPurchaseView.Checked) ? LineItemViewSetting.PurchaseView : LineItemViewSetting.Standard;
                 OnLineItemViewChangeParameters parameters = new OnLineItemViewChangeParameters(m_oQuote.QuotationID, viewSetting);
                 m_oProgrammingPoints.OnLineItemViewChange(parameters);
             }
@@ -982,7 +982,7 @@ namespace DorroTo.LineItemControl
         }
         private void btnCustom_Click(object sender, System.EventArgs e)
         {
-            RunCustomButtonData RCBData = new RunCustomButtonData(this.m_oAppObject, this.m_oQuote, CustomButtonLocation.LineItem);
+            RunCustomButtonData RCBData = new RunCustomButtonData(this.m_oAppObject, this.m_oQuote, CustomButtonLocation.LineItemMasterContainerExpanderPanel);
 
             m_oProgrammingPoints.RunCustomButtonLogic(RCBData);
 

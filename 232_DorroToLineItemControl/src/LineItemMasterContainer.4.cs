@@ -131,7 +131,7 @@ namespace DorroTo.LineItemControl
                     }
 
                     // Apply pricing changes to setup charges if the apply pricing to setup charge checkbox is checked
-                    if (quoteLine.LineItemSourceType == LineItemSourceType.Item && oParameters.ApplyChangesToSetupCharge)
+                    if (quoteLine.LineItemSourceType == LineItemSourceType.LineItem && oParameters.ApplyChangesToSetupCharge)
                     {
                         int i = 0;
                         SetupCharge lineSetupCharge = null;
@@ -274,29 +274,29 @@ namespace DorroTo.LineItemControl
                     lastSelectedMasterLines.Add(li.LineItemMaster);
                 }
             }
-            LineItemControlViews currView = LineItemControlViews.Limited;
+            LineItemControlViews currView = LineItemControlViews.Lite;
 
             if (wpfLineItemControl1.LineItemContainer.Settings != null && buttonLineItemView.Tag != null)
             {
                 // The Tag holds the view the button currently shows, and the settings are switched
                 // to the other view. When Settings or Tag is null, currView stays Limited.
                 currView = (LineItemControlViews)buttonLineItemView.Tag;
-                if (currView == LineItemControlViews.Limited) //show ShowFull            
+                if (currView == LineItemControlViews.Lite) //show ShowFull            
                 {
                     wpfLineItemControl1.LineItemContainer.Settings.LineItemControlView = LineItemControlViews.Full;
                 }
                 else //show ShowLimited
                 {
-                    wpfLineItemControl1.LineItemContainer.Settings.LineItemControlView = LineItemControlViews.Limited;
+                    wpfLineItemControl1.LineItemContainer.Settings.LineItemControlView = LineItemControlViews.Lite;
                 }
 
                 // Text, Tag and setting are kept in step here. The setting is rewritten to the
                 // value it already has.
-                if (wpfLineItemControl1.LineItemContainer.Settings.LineItemControlView == LineItemControlViews.Limited) //show ShowFull
+                if (wpfLineItemControl1.LineItemContainer.Settings.LineItemControlView == LineItemControlViews.Lite) //show ShowFull
                 {
                     buttonLineItemView.Text = LineItemControlResources.Strings.ShowLimitedLineInformation;
-                    buttonLineItemView.Tag = LineItemControlViews.Limited;
-                    wpfLineItemControl1.LineItemContainer.Settings.LineItemControlView = LineItemControlViews.Limited;
+                    buttonLineItemView.Tag = LineItemControlViews.Lite;
+                    wpfLineItemControl1.LineItemContainer.Settings.LineItemControlView = LineItemControlViews.Lite;
                 }
                 else
                 {
@@ -435,7 +435,7 @@ namespace DorroTo.LineItemControl
 
         private void buttonLineItemPriceOptions_Click(object sender, EventArgs e)
         {
-            contextMenuStripLineItemPriceOptions.Show(buttonLineItemPriceOptions, new Point(0, 0));
+            contextMenuStripLineItemPriceOptions.Show(buttonLineItemPriceOptions, new System.Drawing.Point(0, 0));
         }
         /// <summary>
         /// Positions the summary controls right to left from txtTotalGuestPrice, each one placed

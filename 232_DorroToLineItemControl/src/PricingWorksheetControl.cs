@@ -10,6 +10,7 @@ using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.User;
 using ZALDETIA.ApplicationObject;
+using DorroTo.LineItemControl.Properties;
 
 namespace DorroTo.LineItemControl
 {
@@ -899,7 +900,7 @@ namespace DorroTo.LineItemControl
         {
             QuotingPreferences oPricingPreferences = m_oQuote.GetPricingPreferences();
 
-            int iMarkupType = oPricingPreferences.MarkupType;
+            int iMarkupType = (int)oPricingPreferences.MarkupType;
             float fMarginAmt = oPricingPreferences.MarginAmt;
             float fMarginPct = oPricingPreferences.MarginPct;
             double dTax1Pct = oPricingPreferences.Tax1;

@@ -7,6 +7,7 @@ namespace DorroTo.LineItemControl
     using System.Windows.Media;
     using System.Windows.Controls;
     using System.Windows.Controls.Primitives;
+    using WeltaRiaEditor.RuleBuilder.UI;
 
     /// <summary>
     /// Helper class for WPF

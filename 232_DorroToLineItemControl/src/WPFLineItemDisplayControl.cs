@@ -2183,7 +2183,7 @@ namespace DorroTo.LineItemControl
                 else
                 {
                     txtBlock = new WPFTextBlock();
-                    StyleHelper.ApplyTextBlockStyle(LineItemInformation.SharedResources.Styles, txtBlock, LineItemDisplayColumns.PKMessage, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
+                    StyleHelper.ApplyTextBlockStyle(LineItemInformation.SharedResources.Styles, (TextBlock)txtBlock, LineItemDisplayColumns.PKMessage, LineItemInformation.SharedResources.Settings.LineItemControlView, StyleHelper.StyleLocations.Row);
                     txtBlock.Background = CreateBackgroundBrush(0);
                     border.Child = txtBlock;
                 }

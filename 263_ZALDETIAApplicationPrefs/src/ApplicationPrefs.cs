@@ -87,6 +87,8 @@ namespace ZALDETIA.ApplicationPrefs
         /// <summary>The line item header's column widths the user left, for the full view and for the other views.</summary>
         public LineItemControlColumnList LineItemControlColumnsFull { get; set; } = new LineItemControlColumnList();
         public LineItemControlColumnList LineItemControlColumnsLite { get; set; } = new LineItemControlColumnList();
+        /// <summary>Whether the line item tab shows its pricing summary panel.</summary>
+        public bool ShowPricingSummaryInLineItemControl { get; set; }
 
         /// <summary>The user's standing answer to the vendor pricing reset question; none: ask each time.</summary>
         public IndependentPricingOptions? ResetVendorPricingPref { get; set; }
@@ -116,6 +118,19 @@ namespace ZALDETIA.ApplicationPrefs
         public string OrderIntegrationExportPath { get; set; } = string.Empty;
         /// <summary>Whether logging off checks for updates.</summary>
         public bool CheckForUpdatesOnLogoff { get; set; }
+        /// <summary>The brands and sales territories the custom items tab shows (empty: all; [-1]: none checked).</summary>
+        public System.Collections.Generic.List<int> CustomProcessWFQBrandIDs { get; } = new System.Collections.Generic.List<int>();
+        public System.Collections.Generic.List<int> CustomProcessWFQSalesTerritories { get; } = new System.Collections.Generic.List<int>();
+        /// <summary>The new quote window's last size (empty: not saved yet) and its client columns.</summary>
+        public System.Drawing.Rectangle RectFormNewQuote { get; set; }
+        public NewQuoteColumnList NewQuoteColumnList { get; set; } = new NewQuoteColumnList();
+
+        private static void LoadIDs(System.Collections.Generic.List<int> ids, string text)
+        {
+            ids.Clear();
+            foreach (string id in text.Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries))
+                ids.Add(int.Parse(id, System.Globalization.CultureInfo.InvariantCulture));
+        }
 
         /// <summary>Keeps the project list (and the other preferences) on disk.</summary>
         public void SaveProjects()
@@ -232,6 +247,7 @@ namespace ZALDETIA.ApplicationPrefs
             w.WriteStartElement("LineItemControlColumnsLite");
             w.WriteRaw(LineItemControlColumnsLite.GetSerialization());
             w.WriteEndElement();
+            w.WriteElementString("ShowPricingSummaryInLineItemControl", ShowPricingSummaryInLineItemControl.ToString());
             w.WriteElementString("OpenQuoteLimit", OpenQuoteLimit.ToString(System.Globalization.CultureInfo.InvariantCulture));
             w.WriteElementString("ProjectTreeFilterOverride", ProjectTreeFilterOverride.ToString(System.Globalization.CultureInfo.InvariantCulture));
             System.Drawing.Rectangle fm = FormMainCoordinates;
@@ -247,6 +263,13 @@ namespace ZALDETIA.ApplicationPrefs
             w.WriteElementString("AutoRunOrderIntegration", AutoRunOrderIntegration.ToString());
             w.WriteElementString("OrderIntegrationExportPath", OrderIntegrationExportPath ?? string.Empty);
             w.WriteElementString("CheckForUpdatesOnLogoff", CheckForUpdatesOnLogoff.ToString());
+            w.WriteElementString("CustomProcessWFQBrandIDs", string.Join(",", CustomProcessWFQBrandIDs));
+            w.WriteElementString("CustomProcessWFQSalesTerritories", string.Join(",", CustomProcessWFQSalesTerritories));
+            System.Drawing.Rectangle nq = RectFormNewQuote;
+            w.WriteElementString("RectFormNewQuote", string.Join(",", nq.X, nq.Y, nq.Width, nq.Height));
+            w.WriteStartElement("NewQuoteColumnList");
+            w.WriteRaw(NewQuoteColumnList.GetSerialization());
+            w.WriteEndElement();
             w.WriteStartElement("GridPreferences");
             foreach (var user in m_oGridPreferences)
                 foreach (var row in user.Value)
@@ -324,6 +347,7 @@ namespace ZALDETIA.ApplicationPrefs
                     case "ResetVendorPricingPref": ResetVendorPricingPref = (IndependentPricingOptions)int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
                     case "SelectedReportSettings": if (n.FirstChild != null) SelectedReportSettings.LoadSerialization(n.FirstChild); break;
                     case "LineItemControlColumnsFull": LineItemControlColumnsFull = new LineItemControlColumnList(); if (n.FirstChild != null) LineItemControlColumnsFull.LoadSerialization(n.FirstChild); break;
+                    case "ShowPricingSummaryInLineItemControl": ShowPricingSummaryInLineItemControl = bool.Parse(n.InnerText); break;
                     case "LineItemControlColumnsLite": LineItemControlColumnsLite = new LineItemControlColumnList(); if (n.FirstChild != null) LineItemControlColumnsLite.LoadSerialization(n.FirstChild); break;
                     case "OpenQuoteLimit": OpenQuoteLimit = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
                     case "ProjectTreeFilterOverride": ProjectTreeFilterOverride = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
@@ -348,6 +372,15 @@ namespace ZALDETIA.ApplicationPrefs
                     case "AutoRunOrderIntegration": AutoRunOrderIntegration = bool.Parse(n.InnerText); break;
                     case "OrderIntegrationExportPath": OrderIntegrationExportPath = n.InnerText; break;
                     case "CheckForUpdatesOnLogoff": CheckForUpdatesOnLogoff = bool.Parse(n.InnerText); break;
+                    case "CustomProcessWFQBrandIDs": LoadIDs(CustomProcessWFQBrandIDs, n.InnerText); break;
+                    case "CustomProcessWFQSalesTerritories": LoadIDs(CustomProcessWFQSalesTerritories, n.InnerText); break;
+                    case "RectFormNewQuote":
+                        string[] nqParts = n.InnerText.Split(',');
+                        if (nqParts.Length == 4)
+                            RectFormNewQuote = new System.Drawing.Rectangle(int.Parse(nqParts[0], System.Globalization.CultureInfo.InvariantCulture), int.Parse(nqParts[1], System.Globalization.CultureInfo.InvariantCulture),
+                                int.Parse(nqParts[2], System.Globalization.CultureInfo.InvariantCulture), int.Parse(nqParts[3], System.Globalization.CultureInfo.InvariantCulture));
+                        break;
+                    case "NewQuoteColumnList": NewQuoteColumnList = new NewQuoteColumnList(); if (n.FirstChild != null) NewQuoteColumnList.LoadSerialization(n.FirstChild); break;
                     case "GridPreferences":
                         m_oGridPreferences.Clear();
                         foreach (XmlNode row in n.ChildNodes)

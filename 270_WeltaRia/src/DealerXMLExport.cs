@@ -9,7 +9,9 @@ using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary;
 using DorroTo.RenderControl.Primes;
 using ZALDETIA.IDataAccess;
+using IDataAccess = ZALDETIA.IDataAccess;
 using ZALDETIA.Errorhandler;
+using Errorhandler = ZALDETIA.Errorhandler;
 
 namespace WeltaRia {
 	/// <summary>
@@ -417,7 +419,7 @@ namespace WeltaRia {
             Bitmap ReturnImage = new Bitmap(100, 100);
             
             // create a render control
-            Controls.RenderControl.RenderDrawing oRender = new Controls.RenderControl.RenderDrawing();
+            DorroTo.RenderControl.RenderDrawing oRender = new DorroTo.RenderControl.RenderDrawing();
 
             // load it with the unserialized primes
             oRender.PrimeContainers = (new PrimeConverter()).ConvertStreamToPrimes(primes);
@@ -446,7 +448,7 @@ namespace WeltaRia {
 
             // if we have them...
             if (primesList != null) {
-                Controls.RenderControl.DrawDXF.RenderDXF oRender = new Controls.RenderControl.DrawDXF.RenderDXF(primesList);
+                DorroTo.RenderControl.DrawDXF.RenderDXF oRender = new DorroTo.RenderControl.DrawDXF.RenderDXF(primesList);
 
                 string DXFString = oRender.DrawPrimesDXF();
                 

@@ -25,7 +25,11 @@ namespace WeltaRia.ProgrammingPoints
         // Named by 009 (WeltaRia.ClientApplication).
         CopyLineItemMaster = 14, CopyLineItem = 15, NEWITEM = 16,
         // Named by 009 (WeltaRia.ClientApplication).
-        TouchQuoteAddQuantity = 34
+        TouchQuoteAddQuantity = 34,
+        // Named by 078 (MasterControl: the margin of a child line).
+        UpdateMarginForChildLineItem = 35,
+        // Named by 078 (FormSpecialOrder: a special order line's price).
+        QuoteSpecialOrder = 36
     }
 
     /// <summary>

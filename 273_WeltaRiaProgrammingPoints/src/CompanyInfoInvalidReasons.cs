@@ -13,6 +13,8 @@ namespace WeltaRia.ProgrammingPoints
         DuplicateCompanyName = 1,
         InvalidIntegrationId = 2,
         InvalidIntegrationId2 = 4,
-        BlankIntegrationId2 = 8
+        BlankIntegrationId2 = 8,
+        // Named by 161 (CompanyInfo).
+        DuplicateIntegrationID2 = 16
     }
 }

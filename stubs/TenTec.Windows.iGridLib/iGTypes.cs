@@ -86,6 +86,10 @@ namespace TenTec.Windows.iGridLib
         public bool AllowMoving { get; set; } = true;
         public iGCellStyle CellStyle { get; set; } = new iGCellStyle();
         public bool AllowSizing { get; set; } = true;
+        public bool ShowWhenGrouped { get; set; }
+        public iGSortType SortType { get; set; }
+        public bool CustomGrouping { get; set; }
+        public bool Visible { get; set; } = true;
         public iGColPattern Clone() { iGColPattern p = (iGColPattern)MemberwiseClone(); p.CellStyle = CellStyle == null ? null : CellStyle.Clone(); return p; }
     }
 
@@ -205,6 +209,8 @@ namespace TenTec.Windows.iGridLib
     {
         public iGColHdrClickEventArgs(int colIndex) { ColIndex = colIndex; }
         public int ColIndex { get; }
+        /// <summary>False: the grid does not sort by the clicked column itself.</summary>
+        public bool DoDefault { get; set; } = true;
     }
     public class iGAfterAutoGroupRowCreatedEventArgs : EventArgs
     {

@@ -100,8 +100,11 @@ namespace TenTec.Windows.iGridLib
         public event iGAfterRowStateChangedEventHandler AfterRowStateChanged;
         public event iGStartDragCellEventHandler StartDragCell;
         public event iGAfterAutoGroupRowCreatedEventHandler AfterAutoGroupRowCreated;
+        public event iGColHdrClickEventHandler ColHdrClick;
         /// <summary>The text line under each row (one cell per row).</summary>
         public iGRowTextCol RowTextCol { get; } = new iGRowTextCol();
+        /// <summary>Whether the text line under each row shows.</summary>
+        public bool RowTextVisible { get; set; }
         /// <summary>Sorts the rows by the first column of SortObject, if any.</summary>
         public void Sort()
         {
@@ -276,6 +279,10 @@ namespace TenTec.Windows.iGridLib
                 iGCol col = Add(p.Key, p.Text as string, p.Width);
                 col.CellStyle = p.CellStyle;
                 col.ColHdrStyle = p.ColHdrStyle;
+                col.ShowWhenGrouped = p.ShowWhenGrouped;
+                col.SortType = p.SortType;
+                col.CustomGrouping = p.CustomGrouping;
+                col.Visible = p.Visible;
             }
         }
         public void RemoveRange(int index, int count)
@@ -566,6 +573,7 @@ namespace TenTec.Windows.iGridLib
     public class iGRowTextCol
     {
         public iGRowTextColCells Cells { get; } = new iGRowTextColCells();
+        public bool ShowWhenGrouped { get; set; }
     }
 
     public class iGRowTextColCells
@@ -597,6 +605,11 @@ namespace TenTec.Windows.iGridLib
         public iGSortItem Add(string colKey, iGSortOrder order)
         {
             return Add(Grid.Cols[colKey].Index, order, iGSortType.Default);
+        }
+
+        public iGSortItem Add(int colIndex, iGSortOrder order)
+        {
+            return Add(colIndex, order, iGSortType.Default);
         }
 
         public iGSortItem Add(int colIndex, iGSortOrder order, iGSortType type)

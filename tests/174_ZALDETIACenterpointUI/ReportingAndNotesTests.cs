@@ -1,4 +1,5 @@
 using System;
+using System.Collections;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
@@ -14,7 +15,9 @@ using ZALDETIA.CenterpointUI;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.PerformanceData;
 using ZALDETIA.CommonLibrary.Quotation;
+using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Security;
+using ZALDETIA.IDataAccess;
 using ZALDETIA.Reporting;
 using ZALDETIA.User;
 
@@ -99,6 +102,68 @@ namespace Suite.Tests
                 Assert.Equal("Gate code 4411", doc.DocumentElement["note2"].InnerText);
                 Assert.Equal("bob", doc.DocumentElement["note2"].GetAttribute("lastmodifiedusername"));
                 Assert.Equal("Old", doc.DocumentElement["note3"].InnerText);
+            }
+            finally
+            {
+                Directory.Delete(dir, true);
+            }
+        }
+            private static T Find<T>(Control form, string name) where T : Control
+        {
+            return (T)form.Controls.Find(name, true)[0];
+        }
+
+        // A user outside the manufacturer without access to the fax queue gets the e-mail form only, with the subject left
+        // to fill in; the manufacturer gets the subject filled in.
+        [Fact]
+        public void AnOutsideUserOnlyEmailsAndOnlyTheManufacturerGetsTheSubject()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "fx-" + Guid.NewGuid().ToString("N"));
+            try
+            {
+                clsApplicationObject app = App(dir);
+                app.DataAccess = new Mock<IDataAccess>().Object;
+                Func<FormEditFax> open = () => new FormEditFax(null, app, "quote.xml", "Acknowledgement", "<Report/>", "//Quote", new ActiveReportList(),
+                    FaxDataParentIDTypes.NoneSelected, new clsQuotation(), "Order Confirmation for 17", ActiveReportLayoutType.Version9, null, "R1", null);
+                using (FormEditFax form = open())
+                {
+                    Assert.Equal(CenterpointUIResources.Strings.Email, form.Text);
+                    Assert.Equal(string.Empty, Find<TextBox>(form, "textSubject").Text);
+                }
+                app.User.Manufacturer = true;
+                using (FormEditFax form = open())
+                    Assert.Equal("Order Confirmation for 17", Find<TextBox>(form, "textSubject").Text);
+            }
+            finally
+            {
+                Directory.Delete(dir, true);
+            }
+        }
+
+        // Quotes added to the batch are listed once each, with their client, however often they are picked.
+        [Fact]
+        public void BatchPrintingListsEachPickedQuoteOnceWithItsClient()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "bp-" + Guid.NewGuid().ToString("N"));
+            try
+            {
+                clsApplicationObject app = App(dir);
+                var first = new clsQuotation { QuotationID = Guid.NewGuid(), UserQuoteNumber = "101", ClientID = Guid.NewGuid() };
+                var second = new clsQuotation { QuotationID = Guid.NewGuid(), UserQuoteNumber = "102", ClientID = first.ClientID };
+                var data = new Mock<IDataAccess>();
+                data.Setup(d => d.GetClientsForUser(It.IsAny<Guid>(), false, false)).Returns(new NameGUIDList());
+                data.Setup(d => d.LoadQuote(first.QuotationID)).Returns(first);
+                data.Setup(d => d.LoadQuote(second.QuotationID)).Returns(second);
+                data.Setup(d => d.GetClientName(first.ClientID)).Returns("Smith Windows");
+                app.DataAccess = data.Object;
+                using (var form = new FormBatchReportPrinting(app, dir, null, null, null))
+                {
+                    typeof(FormBatchReportPrinting).GetMethod("UpdateQuotesListView", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                        .Invoke(form, new object[] { new ArrayList { first.QuotationID, second.QuotationID, first.QuotationID }, true });
+                    ListView quotes = Find<ListView>(form, "lsvQuotes");
+                    Assert.Equal(new[] { "101", "102" }, quotes.Items.Cast<ListViewItem>().Select(i => i.Text).ToArray());
+                    Assert.Equal("Smith Windows", quotes.Items[1].SubItems[1].Text);
+                }
             }
             finally
             {

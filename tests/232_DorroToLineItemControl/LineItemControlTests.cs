@@ -10,9 +10,17 @@ namespace Suite.Tests
         [Fact]
         public void CurrencyToDoubleReadsAPriceAndTakesTbdAsZero()
         {
+            CultureInfo culture = Thread.CurrentThread.CurrentCulture;
             Thread.CurrentThread.CurrentCulture = new CultureInfo("en-US");
-            Assert.Equal(1234.5, MyUtilities.CurrencyToDouble("$1,234.50"));
-            Assert.Equal(0, MyUtilities.CurrencyToDouble("T.B.D."));
+            try
+            {
+                Assert.Equal(1234.5, MyUtilities.CurrencyToDouble("$1,234.50"));
+                Assert.Equal(0, MyUtilities.CurrencyToDouble("T.B.D."));
+            }
+            finally
+            {
+                Thread.CurrentThread.CurrentCulture = culture;
+            }
         }
     }
 }

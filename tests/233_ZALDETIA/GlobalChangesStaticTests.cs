@@ -16,8 +16,9 @@ namespace Suite.Tests
 {
     public class GlobalChangesStaticTests
     {
-        // Global and series changes from the quote window first take the window's unsaved edits into the quote; a
-        // programming point that refuses then stops them before any window, with no lines changed and no after-hook.
+        // Global and series changes from the quote window (and those made on a new alternate) first take the window's
+        // unsaved edits into the quote; a programming point that refuses then stops them before any window, with no lines
+        // changed and no after-hook.
         [Fact]
         public void ARefusingProgrammingPointStopsGlobalAndSeriesChangesAfterTheEditsAreTaken()
         {
@@ -36,7 +37,7 @@ namespace Suite.Tests
                 points.Setup(p => p.BeforeGlobalChanges(quote, app)).Returns(() => { taken.Add("before"); return false; });
                 points.Setup(p => p.BeforeGlobalSeriesChanges(quote, app)).Returns(() => { taken.Add("before series"); return false; });
 
-                using (Control window = new Control())
+                using (Form window = new Form())
                 {
                     Assert.False(GlobalChangesStatic.RunGlobalChanges(false, false, false, out List<Guid> changed, false, points.Object, quote, app, null,
                         window, true, null, -1));
@@ -44,8 +45,12 @@ namespace Suite.Tests
                     Assert.False(SeriesChangesStatic.RunSeriesChanges(false, out List<Guid> seriesChanged, false, points.Object, quote, app, null,
                         window, true, -1));
                     Assert.Null(seriesChanged);
+                    List<Guid> alternateChanged = new List<Guid>();
+                    Assert.False(GlobalChangesStatic.RunGlobalChangesForAlternate(ref alternateChanged, points.Object, quote, app, window, null,
+                        new GlobalChangeOptions()));
+                    Assert.Null(alternateChanged);
                 }
-                Assert.Equal(new[] { "edits", "before", "edits", "before series" }, taken);
+                Assert.Equal(new[] { "edits", "before", "edits", "before series", "edits", "before" }, taken);
                 points.Verify(p => p.AfterGlobalChanges(It.IsAny<clsQuotation>(), It.IsAny<clsApplicationObject>()), Times.Never());
                 points.Verify(p => p.AfterGlobalSeriesChanges(It.IsAny<AfterGlobalSeriesChangesInfo>()), Times.Never());
             }

@@ -17,7 +17,6 @@ using ZALDETIA.ApplicationPrefs;
 using ZALDETIA.CustomUIFramework.Events;
 using System.Drawing.Drawing2D;
 using IDataAccessLib = ZALDETIA.IDataAccess;
-using CommonLibrary = ZALDETIA.CommonLibrary;
 using GlobalChanges = ZALDETIA.GlobalChanges;
 using WeltaRia.SpecialOrder;
 
@@ -228,7 +227,7 @@ namespace WeltaRia.ClientApplication
 
                     case CreateAlternateOptions.AlternateChangeTypes.GlobalChangesSeries:
                             timeBeforeRunningChangeProcesses = DateTime.Now;
-                        fRunChangeProcessForAlternate = GlobalChanges.SeriesChangesStatic.RunSeriesChangesForAlternate(ref liLineItemMastersToRePricePKLater, m_oProgrammingPoints, oNewQuote, AppObject, this, options.SeriesChangeOptions);
+                        fRunChangeProcessForAlternate = GlobalChanges.SeriesChangesStatic.RunSeriesChangesForAlternate(out liLineItemMastersToRePricePKLater, m_oProgrammingPoints, oNewQuote, AppObject, this, options.SeriesChangeOptions);
                             timeAfterRunningChangeProcesses = DateTime.Now;
                         break;
                             default:

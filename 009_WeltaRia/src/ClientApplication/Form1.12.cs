@@ -21,8 +21,6 @@ using ZALDETIA.HelperClasses;
 
 using static ZALDETIA.CommonLibrary.Workflow;
 using ZALDETIA.CommonLibrary.WPF;
-using HelperClasses = ZALDETIA.HelperClasses;
-using CommonLibrary = ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.ClientApplication
 

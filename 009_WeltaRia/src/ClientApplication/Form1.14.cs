@@ -19,7 +19,6 @@ using WeltaRia.ProgrammingPoints;
 using WeltaRia.CenterpointResources;
 using ZALDETIA.QuoteManagement;
 using ZALDETIA.User;
-using CommonLibrary = ZALDETIA.CommonLibrary;
 using ZALDETIA.CenterpointUI;
 
 namespace WeltaRia.ClientApplication

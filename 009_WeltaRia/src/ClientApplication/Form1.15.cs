@@ -69,7 +69,6 @@ using ZALDETIA.POSClient;
 #if Version4
 using ZALDETIA.ReportDesigner;
 #endif
-using CommonLibrary = ZALDETIA.CommonLibrary;
 
 
 

@@ -637,7 +637,7 @@ namespace WeltaRia.ClientApplication
                     // The messages are shown on a separate background thread, so login does not
                     // wait for them. The thread copies the UI thread's cultures so its text is
                     // localized the same way.
-                    Thread oMessageOfTheDayThread = new Thread(() => MessageOfTheDay.MessageOfTheDay.Display());
+                    Thread oMessageOfTheDayThread = new Thread(() => MessageOfTheDay.MessageOfTheDay.Display(AppObject));
                     oMessageOfTheDayThread.Name = "ViewMessageOfTheDay";
                     oMessageOfTheDayThread.IsBackground = true;
                     oMessageOfTheDayThread.CurrentUICulture = Thread.CurrentThread.CurrentUICulture;

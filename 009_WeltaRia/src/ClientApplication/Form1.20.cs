@@ -14,7 +14,6 @@ using System.Threading;
 using ZALDETIA.CenterpointQuoteControls;
 using ZALDETIA.UpdatePKBusinessLogic;
 using Strings = WeltaRia.CenterpointResources.Strings;
-using CommonLibrary = ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.ClientApplication
 {
@@ -386,7 +385,7 @@ namespace WeltaRia.ClientApplication
             MasterControl.PrintQuote += new EventHandler(OnPrintQuote);
             MasterControl.SaveQuote += new EventHandler<ZALDETIA.CommonLibrary.SaveQuoteEventArgs>(OnCurrentSaveQuote);
 
-            MasterControl.ProjectSearch += new QuoteDataControl.OnProjectSearchHandler(DoProjectSearch);
+            MasterControl.ProjectSearch += new ZALDETIA.QuoteDataControl.OnProjectSearchHandler(DoProjectSearch);
 			
 			//
 			// 	Custom Order Tab
@@ -405,7 +404,7 @@ namespace WeltaRia.ClientApplication
 			//
 			QuoteHeaderControl2.QuoteSetDirty += new QuoteHeaderControl2.OnQuoteSetDirtyHandler(Current_DirtyQuote);
 			QuoteHeaderControl2.ProjectChanged += new ZALDETIA.CommonLibrary.Quotation.ProjectData.OnChangeProjectHandler(ChangeProject);
-			QuoteHeaderControl2.ProjectSearch += new QuoteDataControl.OnProjectSearchHandler(DoProjectSearch);
+			QuoteHeaderControl2.ProjectSearch += new ZALDETIA.QuoteDataControl.OnProjectSearchHandler(DoProjectSearch);
 
 			//
 			// 	Quote History Tab
@@ -484,7 +483,7 @@ namespace WeltaRia.ClientApplication
             MasterControl.PrintQuote -= new EventHandler(OnPrintQuote);
             MasterControl.SaveQuote -= new EventHandler<ZALDETIA.CommonLibrary.SaveQuoteEventArgs>(OnCurrentSaveQuote);
 
-            MasterControl.ProjectSearch -= new QuoteDataControl.OnProjectSearchHandler(DoProjectSearch);
+            MasterControl.ProjectSearch -= new ZALDETIA.QuoteDataControl.OnProjectSearchHandler(DoProjectSearch);
 
             //
             // 	Custom Order Tab
@@ -503,7 +502,7 @@ namespace WeltaRia.ClientApplication
             //
             QuoteHeaderControl2.QuoteSetDirty -= new QuoteHeaderControl2.OnQuoteSetDirtyHandler(Current_DirtyQuote);
             QuoteHeaderControl2.ProjectChanged -= new ZALDETIA.CommonLibrary.Quotation.ProjectData.OnChangeProjectHandler(ChangeProject);
-            QuoteHeaderControl2.ProjectSearch -= new QuoteDataControl.OnProjectSearchHandler(DoProjectSearch);
+            QuoteHeaderControl2.ProjectSearch -= new ZALDETIA.QuoteDataControl.OnProjectSearchHandler(DoProjectSearch);
 
             //
             // 	Quote History Tab

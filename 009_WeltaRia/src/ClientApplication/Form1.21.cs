@@ -18,7 +18,6 @@ using WeltaRia.Tracking;
 using WeltaRia.WebCommon;
 using WeltaRia.CenterpointResources;
 using ConfiguratorStruct = ZALDETIA.CommonLibrary.ConfiguratorStruct;
-using ParadigmPlus = WeltaRia;
 
 namespace WeltaRia.ClientApplication
 {

@@ -23,8 +23,6 @@ using WeltaRia.ProgrammingPoints;
 using WeltaRia.SpecialOrder;
 using ZALDETIA.UpdatePK;
 using ZALDETIA.UpdatePKBusinessLogic;
-using ApplicationConfiguration = ZALDETIA.ApplicationConfiguration;
-using CommonLibrary = ZALDETIA.CommonLibrary;
 using PelneLor = ZALDETIA.PelneLor;
 
 namespace WeltaRia.ClientApplication
@@ -530,7 +528,9 @@ namespace WeltaRia.ClientApplication
                             CenterpointStatic.RunAutoLoader(false, false, AppObject, m_sUserName, "", QuotingApplicationUI.QuotingClient);
                             break;
                     }
-                    CoFreeUnusedLibraries();
+                    // ole32 is there only on Windows; elsewhere there are no COM libraries to free.
+                    try { CoFreeUnusedLibraries(); }
+                    catch (DllNotFoundException) { }
                 }
                 catch (Exception ex)
                 {

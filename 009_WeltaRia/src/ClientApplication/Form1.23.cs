@@ -18,9 +18,7 @@ using WeltaRia.ProgrammingPoints;
 using WeltaRia.CenterpointResources;
 using ZALDETIA.AutoloaderLib;
 using AutoloaderMgr = ZALDETIA.AutoloaderMgr;
-using Errorhandler = ZALDETIA.Errorhandler;
 using ConfiguratorTypes = ZALDETIA.CommonLibrary.ConfiguratorTypes;
-using ApplicationObject = ZALDETIA.ApplicationObject;
 
 namespace WeltaRia.ClientApplication
 {

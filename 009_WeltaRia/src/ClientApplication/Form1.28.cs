@@ -36,8 +36,6 @@ using WeltaRia.CenterpointResources;
 using ZALDETIA.CenterpointUI.Properties;
 
 using Form = System.Windows.Forms.Form;
-using AdministrativeUI = ZALDETIA.AdministrativeUI;
-using GeneralUI = ZALDETIA.GeneralUI;
 
 namespace WeltaRia.ClientApplication
 {

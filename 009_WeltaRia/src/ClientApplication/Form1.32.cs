@@ -15,7 +15,6 @@ using WeltaRia.CenterpointResources;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.QuoteManagement;
 using ZALDETIA.CenterpointUI;
-using HelperClasses = ZALDETIA.HelperClasses;
 
 namespace WeltaRia.ClientApplication
 {

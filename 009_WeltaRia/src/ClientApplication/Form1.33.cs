@@ -29,7 +29,6 @@ using WeltaRia.WebCommon;
 using WeltaRia.DaltaRix;
 using WeltaRia.TalbeNor;
 using WeltaRia.CenterpointResources;
-using ApplicationObject = ZALDETIA.ApplicationObject;
 namespace WeltaRia.ClientApplication
 {
    public partial class Form1 : System.Windows.Forms.Form
@@ -901,7 +900,7 @@ namespace WeltaRia.ClientApplication
                // Import without asking when the stored choice is WITHPROMPT, or when it is still
                // ASK and this call's mode is ALWAYS. The question is shown only when both the
                // stored choice and this call's mode are ASK.
-               if (childParentPrompt == Convert.ToInt32(RelatedQuotesImportingMode.ASK) || (childParentPrompt == Convert.ToInt32(RelatedQuotesImportingMode.ASK) && (checkForRelatedQuotes == RelatedQuotesImportingMode.ALWAYS || ((checkForRelatedQuotes == RelatedQuotesImportingMode.ASK &&
+               if (childParentPrompt == Convert.ToInt32(RelatedQuotesImportingMode.WITHPROMPT) || (childParentPrompt == Convert.ToInt32(RelatedQuotesImportingMode.ASK) && (checkForRelatedQuotes == RelatedQuotesImportingMode.ALWAYS || ((checkForRelatedQuotes == RelatedQuotesImportingMode.ASK &&
                   ZALDETIABox.Show(message, "Import", MessageBoxButtons.YesNo) == DialogResult.Yes)))))
                {
                   // Setting ALWAYS makes later siblings and cousins in the same run import without

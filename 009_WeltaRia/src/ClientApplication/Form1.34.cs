@@ -31,7 +31,6 @@ using ZALDETIA.StockUnitManagement;
 using ZALDETIA.UserManagement;
 using Microsoft.Win32;
 using IWin32Window = System.Windows.Forms.IWin32Window;
-using AdministrativeUI = ZALDETIA.AdministrativeUI;
 using ConfiguratorTypes = ZALDETIA.CommonLibrary.ConfiguratorTypes;
 
 

@@ -22,8 +22,6 @@ using ZALDETIA.UserManagement;
 using ZALDETIA.WorkflowProject;
 using static ZALDETIA.CommonLibrary.Quotation.clsQuotation;
 using ZALDETIA.CommonLibrary.UI;
-using GeneralUI = ZALDETIA.GeneralUI;
-using UserManagement = ZALDETIA.UserManagement;
 
 namespace WeltaRia.ClientApplication
 {

@@ -10,7 +10,6 @@ using ZALDETIA.Errorhandler;
 using ZALDETIA.ApplicationObject;
 
 using ZALDETIA.CenterpointUI;
-using GeneralUI = ZALDETIA.GeneralUI;
 
 using ZALDETIA.CommonLibrary;
 using static ZALDETIA.CommonLibrary.Pricing;
@@ -27,12 +26,7 @@ using ZALDETIA.LocalDataAccess;
 
 
 using Common = WeltaRia.Common;
-using HelperClasses = ZALDETIA.HelperClasses;
 using IDataAccess = ZALDETIA.IDataAccess;
-using CommonLibrary = ZALDETIA.CommonLibrary;
-using ApplicationObject = ZALDETIA.ApplicationObject;
-using UpdatePK = ZALDETIA.UpdatePK;
-using ParadigmPlus = WeltaRia;
 
 
 

@@ -136,27 +136,27 @@ namespace WeltaRia.ClientApplication
             }
 
             //Do preloads and stuff..
-            if ((ThreadsToStart & CenterpointBackgroundThreads.DisplayQuote) != CenterpointBackgroundThreads.Empty)
+            if ((ThreadsToStart & CenterpointBackgroundThreads.DisplayQuote) != CenterpointBackgroundThreads.None)
             {
                 PreLoadDisplayQuote(BackgroundAppObject);
             }
 
-            if ((ThreadsToStart & CenterpointBackgroundThreads.NetworkMonitor) != CenterpointBackgroundThreads.Empty)
+            if ((ThreadsToStart & CenterpointBackgroundThreads.NetworkMonitor) != CenterpointBackgroundThreads.None)
             {
                 BackgroundAppObject.StartNetworkMonitor();
             }
 
-            if ((ThreadsToStart & CenterpointBackgroundThreads.CatalogVersionMonitor) != CenterpointBackgroundThreads.Empty)
+            if ((ThreadsToStart & CenterpointBackgroundThreads.CatalogVersionMonitor) != CenterpointBackgroundThreads.None)
             {
                 BackgroundAppObject.StartCatalogMonitor();
             }
 
-            if ((ThreadsToStart & CenterpointBackgroundThreads.ApplicationVersionMonitor) != CenterpointBackgroundThreads.Empty)
+            if ((ThreadsToStart & CenterpointBackgroundThreads.ApplicationVersionMonitor) != CenterpointBackgroundThreads.None)
             {
                 BackgroundAppObject.StartApplicationMonitor();
             }
 
-            if ((ThreadsToStart & CenterpointBackgroundThreads.LocalSynchronizationMonitor) != CenterpointBackgroundThreads.Empty)
+            if ((ThreadsToStart & CenterpointBackgroundThreads.LocalSynchronizationMonitor) != CenterpointBackgroundThreads.None)
             {
                 BackgroundAppObject.StartLocalSynchronizationMonitor();
             }
@@ -169,14 +169,14 @@ namespace WeltaRia.ClientApplication
                 th.StartThreads(ThreadsToStart);
             }
 
-            if ((ThreadsToStart & CenterpointBackgroundThreads.ApplicationTraining) != CenterpointBackgroundThreads.Empty)
+            if ((ThreadsToStart & CenterpointBackgroundThreads.ApplicationTraining) != CenterpointBackgroundThreads.None)
             {
                 //Do long on start initializations here..
                 InitializeTrainingModule(BackgroundAppObject);
             }
             // This block reads the form's AppObject, not the BackgroundAppObject passed in through
             // the argument.
-            if ((ThreadsToStart & CenterpointBackgroundThreads.LogTerminalSessionInfo) != CenterpointBackgroundThreads.Empty)
+            if ((ThreadsToStart & CenterpointBackgroundThreads.LogTerminalSessionInfo) != CenterpointBackgroundThreads.None)
             {
                 bool isTerminalSession = ZALDETIA.CommonLibrary.TerminalServer.TerminalServer.IsTerminalSession();
                 // Manufacturer users record the terminal-session flag through the SQL data access.
@@ -585,6 +585,93 @@ namespace WeltaRia.ClientApplication
                 throw;
             }
 		}
+
+        /// <summary>
+        /// Sets up what a signed-in user's session needs before the window loads: the open-quote list and the objects
+        /// built on it (quote operations, contacts, quote verification, workflow, quote business logic), the menus for
+        /// the user's security, the network/version/synchronization monitors and the thread manager. Runs from the
+        /// constructor (IsFirstLogin true) and again after a log off and log in (false), once the previous session's
+        /// thread manager and monitors have been stopped. Nothing starts here: Form1_Activated starts the work
+        /// gathered in m_eCenterpointBackgroundThreadsOnActivation.
+        /// </summary>
+        private void LoginInitialization(bool IsFirstLogin)
+        {
+            if (IsFirstLogin)
+            {
+                // The application close time (performance data) is measured from the first login.
+                m_dtAppStartTime = DateTime.Now;
+            }
+
+            fIsManufacturer = AppObject.User.Manufacturer;
+
+            m_oCQ = new Dictionary<Guid, CurrentQuote>();
+            oSQO = new SimpleQuoteOperations(AppObject);
+            ContactsObject = new clsContacts(m_oProgrammingPoints, AppObject);
+            m_oQVH = new ZALDETIA.HelperClasses.QuoteVerificationHelper(DoCertify, Current_EngineerQuote, Current_OrderQuote_Foreground,
+                AppObject.RemoteDataAccessSQL, AppObject, m_oProgrammingPoints, ImportQuote, LaunchQuote, Current_CloseQuote, Current_SaveQuote, IsQuoteOpen);
+            m_oWorkflowHelper = new ZALDETIA.WorkflowProject.WorkflowHelper(LoadQuoteFromQuoteControlRequest, AppObject);
+
+            // The business logic shares m_oCQ, so it sees the quotes this form opens; its questions come back here.
+            m_oQuoteBusinessLogic = new QuoteBusinessLogic(m_oCQ, AppObject, m_oProgrammingPoints);
+            m_oQuoteBusinessLogic.BeforeDoOrder += BeforeDoOrder;
+            m_oQuoteBusinessLogic.CurrentUpdateToolbarButtons += Current_UpdateToolbarButtons;
+            m_oQuoteBusinessLogic.ValidateAllRequiredProjectDataAnswered += m_oQuoteControl.ValidateAllRequiredProjectDataAnswered;
+            m_oQuoteBusinessLogic.CheckForQuoteOutOfDatePK += CheckForQuoteOutOfDatePK;
+            m_oQuoteBusinessLogic.PerformUpdateLineItems += PerformUpdateLineItems;
+            m_oQuoteBusinessLogic.RefreshLines += m_oQuoteControl.RefreshLines;
+            m_oQuoteBusinessLogic.FormUpdateTheWorld += Form_UpdateTheWorld;
+            m_oQuoteBusinessLogic.ValidateSubmit += m_oQuoteControl.ValidateSubmit;
+            m_oQuoteBusinessLogic.ShowOrderValidationError += ShowOrderValidationError;
+
+            BuildMenus(IsFirstLogin);
+
+            // The monitors are made again for each session (logging off stops them); their notices reach this form
+            // through the application object's events, which are wired once.
+            if (IsFirstLogin)
+            {
+                AppObject.NetworkStatusChanged += AppObject_NetworkStatusChanged;
+                AppObject.NewCatalogVersionFound += AppObject_NewCatalogVersion;
+                AppObject.NewApplicationVersionFound += AppObject_NewApplicationVersion;
+            }
+            CenterpointBackgroundThreads eThreads = CenterpointBackgroundThreads.NetworkMonitor | CenterpointBackgroundThreads.ApplicationVersionMonitor
+                | CenterpointBackgroundThreads.ApplicationTraining | CenterpointBackgroundThreads.LogTerminalSessionInfo;
+            AppObject.CreateNetworkMonitor();
+            AppObject.CreateApplicationMonitor();
+            if (AppObject.AppConfig.UseCatalogVersionUpdate)
+            {
+                AppObject.CreateCatalogMonitor();
+                eThreads |= CenterpointBackgroundThreads.CatalogVersionMonitor;
+            }
+            if (!fIsManufacturer)
+            {
+                // Only a user working on the local database synchronizes it.
+                AppObject.CreateLocalSynchronizationMonitor();
+                eThreads |= CenterpointBackgroundThreads.LocalSynchronizationMonitor;
+            }
+            if (AppObject.AppConfig.PreloadQuoteControls)
+            {
+                eThreads |= CenterpointBackgroundThreads.DisplayQuote;
+            }
+
+            // The thread manager passes its threads' events on as its own, so the handlers are attached before the
+            // threads are made.
+            InitThreadDelegates();
+            th.RecieveMessage += MessageProcessed;
+            th.RecieveCertifiedMessage += MessageCertify;
+            th.RecieveOrderAckMessage += MessageOrder;
+            th.MessageCount += MessageCount;
+            th.SetMessageBatchMode += SetMessageBatchMode;
+            th.FinishProjectFolderUpdate += FinishProjectFolderUpdate;
+            th.ContactsChanged += RefreshContactsControl;
+            th.DownloadQuote += DownloadQuote;
+            th.RetrieveDownloadProgressCallback += RetrieveDownloadProgressCallback;
+            th.UpdateArchiveRestoreError += UpdateErrorMessageForArchivedQuote;
+            th.Initialize();
+            eThreads |= th.CreateAllThreads();
+            m_bHasThreadManager = true;
+
+            m_eCenterpointBackgroundThreadsOnActivation = eThreads;
+        }
 
 		#region Size and Location constants
       private Size DefaultFormSize = new Size(600, 600);

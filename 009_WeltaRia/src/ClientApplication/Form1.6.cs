@@ -1020,7 +1020,7 @@ namespace WeltaRia.ClientApplication
                     frmpreload.Initialize(appobject, programpoints, resx);
                     frmpreload.Enabled = false;
                     frmpreload.DesktopBounds = new System.Drawing.Rectangle(-10000, -10000, 1000, 1000);
-                    frmpreload.DesktopLocation = new Point(-10000, -10000);
+                    frmpreload.DesktopLocation = new System.Drawing.Point(-10000, -10000);
                     if (!frmpreload.IsHandleCreated)
                     {
                         // The window handle is created up front so the controls are actually built

@@ -24,7 +24,6 @@ using ZALDETIA.User;
 
 using System.Linq;
 using PerformanceData = ZALDETIA.CommonLibrary.PerformanceData;
-using CommonLibrary = ZALDETIA.CommonLibrary;
 using Contacts = ZALDETIA.Contacts;
 
 namespace WeltaRia.ClientApplication

@@ -21,7 +21,6 @@ using System.Threading.Tasks;
 using ZALDETIA.WorkflowProject;
 using DorroTo;
 using System.ServiceModel;
-using HelperClasses = ZALDETIA.HelperClasses;
 
 namespace WeltaRia.ClientApplication
 {

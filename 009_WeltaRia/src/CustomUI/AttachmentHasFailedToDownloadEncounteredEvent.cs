@@ -1,6 +1,5 @@
 using ZALDETIA.CustomUIFramework.Events;
 using System;
-using ApplicationObject = ZALDETIA.ApplicationObject;
 
 namespace WeltaRia.CustomUI
 {

@@ -16,7 +16,6 @@ using System;
 using System.Collections.Generic;
 using System.Threading;
 using ZALDETIA.CallOldParadigm;
-using CommonLibrary = ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.ThreadManager
 {

@@ -28,8 +28,6 @@ using System.Windows.Threading;
 
 using Forms = System.Windows.Forms;
 using Task = System.Threading.Tasks.Task;
-using HelperClasses = ZALDETIA.HelperClasses;
-using QuoteManagement = ZALDETIA.QuoteManagement;
 
 namespace WeltaRia.TouchQuote
 {

@@ -16,8 +16,6 @@ using System.Windows.Controls;
 using System.Windows.Media;
 using System.Windows.Markup;
 using System.Windows.Threading;
-using ApplicationObject = ZALDETIA.ApplicationObject;
-using CommonLibrary = ZALDETIA.CommonLibrary;
 using Quotation = ZALDETIA.CommonLibrary.Quotation;
 using Task = System.Threading.Tasks.Task;
 

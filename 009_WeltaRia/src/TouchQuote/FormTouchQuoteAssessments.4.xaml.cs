@@ -41,9 +41,7 @@ using MouseButtonEventHandler = System.Windows.Input.MouseButtonEventHandler;
 using Color = System.Windows.Media.Color;
 using Path = System.IO.Path;
 using UserControl = System.Windows.Controls.UserControl;
-using ApplicationObject = ZALDETIA.ApplicationObject;
 using Task = System.Threading.Tasks.Task;
-using Errorhandler = ZALDETIA.Errorhandler;
 using Encryption = ZALDETIA.CommonLibrary.Security.Encryption;
 using ConfiguratorTypes = ZALDETIA.CommonLibrary.ConfiguratorTypes;
 

@@ -28,7 +28,6 @@ using MessageBoxButtons = System.Windows.Forms.MessageBoxButtons;
 using DialogResult = System.Windows.Forms.DialogResult;
 using Task = System.Threading.Tasks.Task;
 using CenterpointResources = WeltaRia.CenterpointResources;
-using CenterpointUI = ZALDETIA.CenterpointUI;
 
 namespace WeltaRia.TouchQuote
 {
@@ -98,36 +97,6 @@ namespace WeltaRia.TouchQuote
             }
         }
         #endregion
-
-        /// <summary>
-        /// Applies the suggested line-item changes from an edited line to the other lines and marks
-        /// the quote as unsaved.
-        /// </summary>
-        private async Task AdditionalLinesGCs(clsLineItemMaster oEditedLIM, UserConfigurationChangeManager oUserChanges, List<clsLineItemMaster> oAdditionalLinesToApply)
-        {
-            // Runs the programming-point global update check on the edited line first, so that the
-            // workflow below sees its updated detail.
-            await oEditedLIM.ProgPoints.CheckForGlobalUpdatesAsync(oEditedLIM.Detail, false, true);
-
-            List<clsLineItemMaster> oChangedLIMs = null;
-            ucSignificantOperation oSitedControl = null;
-            // The change workflow runs on the UI dispatcher, and oChangedLIMs is filled through
-            // its out parameter. Applying the results must wait until this invocation finishes.
-            // oSitedControl is always null here.
-            Dictionary<Guid, GlobalChangesResultInfoList> results = await Dispatcher.InvokeAsync(() =>
-            {
-                GCNewWorkFlow oGC = new GCNewWorkFlow();
-                oGC.Initialize(m_oQuote, m_oProgrammingPoints, AppObject);
-                return oGC.GlobalChangesAfterEditWorkflowForAssessment(oEditedLIM, oUserChanges.GetSuggestedChanges(UserConfigurationChangeWorkflows.LineItem), oAdditionalLinesToApply, GetCallConfigurator(IntPtr.Zero, m_oQuote), out oChangedLIMs, UpdateApplyGlobalChangeThreadedDialog, oSitedControl, CustomerDiscount);
-            });
-
-            //apply changes to line items
-            await m_oQuote.GetAssessment().ApplyGlobalChangesResultsAsync(oChangedLIMs, results, CustomerDiscount);
-
-            // Runs last so that the quote counts as changed only after the results have been
-            // applied.
-            await m_oQuote.TakeItOutOfSavedStatusAsync(this);
-        }
 
         public async Task PrintQuoteAssessment(clsQuotation Quote)
         {

@@ -25,7 +25,6 @@ using System.Windows.Forms;
 using Label = System.Windows.Controls.Label;
 using UserControl = System.Windows.Controls.UserControl;
 using RowDefinition = System.Windows.Controls.RowDefinition;
-using CommonLibrary = ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.TouchQuote
 {
@@ -566,8 +565,8 @@ namespace WeltaRia.TouchQuote
                     // through Invoke because it touches WPF controls.
                     var results = await System.Threading.Tasks.Task.Run(() =>
                     {
-                        // The assessment's cross-line changes go through 233's global changes workflow (as
-                        // AdditionalLinesGCs does), restricted to the checked lines, so no line selection is asked.
+                        // The assessment's cross-line changes go through 233's global changes workflow,
+                        // restricted to the checked lines, so no line selection is asked.
                         GCNewWorkFlow oGC = new GCNewWorkFlow();
                         oGC.Initialize(m_oQuote, m_oProgrammingPoints, AppObject);
                         var res = oGC.GlobalChangesAfterEditWorkflowForAssessment(oEditedLIM, oUserChanges.GetSuggestedChanges(UserConfigurationChangeWorkflows.Assessments),

@@ -1,7 +1,6 @@
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Shapes;
-using CommonLibrary = ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.TouchQuote
 {

@@ -19,14 +19,14 @@ namespace WeltaRia.TouchQuote
     {
         private readonly clsQuotation m_oQuote;
         private readonly clsLineItemMaster m_oLIM;
-        private readonly Window m_oOwner;
+        private readonly System.Windows.Window m_oOwner;
         private readonly QuoteAttachmentType m_eEditType;
         private readonly StackPanel m_spImages = new StackPanel();
         private readonly ResourceDictionary m_oStyles;
         private bool FormIsFinished;
 
         public ucAssessmentLineImages(ResourceDictionary Styles, clsQuotation Quote, clsLineItemMaster LIM, clsApplicationObject AppObject,
-            Window Owner, QuoteAttachmentType EditType, bool InTouchMode, bool IsReadOnly)
+            System.Windows.Window Owner, QuoteAttachmentType EditType, bool InTouchMode, bool IsReadOnly)
         {
             m_oQuote = Quote;
             m_oLIM = LIM;

@@ -17,7 +17,7 @@ namespace WeltaRia.TouchQuote
     {
         private bool FormIsFinished;
 
-        public ucGlobalChangeResults(ResourceDictionary Styles, clsQuotation Quote, List<Guid> LinesWithCriticalResults, Window Owner)
+        public ucGlobalChangeResults(ResourceDictionary Styles, clsQuotation Quote, List<Guid> LinesWithCriticalResults, System.Windows.Window Owner)
         {
             ResetEvent = new ManualResetEvent(false);
             Style = UIHelper.GetStyle(StyleTarget.User_Control, "LineMessages", Styles);

@@ -4,7 +4,6 @@ using System.Windows.Controls;
 using System.Windows.Threading;
 using System.Diagnostics;
 using ZALDETIA.GeneralUI;
-using CommonLibrary = ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.TouchQuote {
     internal partial class ucSignificantOperation : UserControl, IDisposable {

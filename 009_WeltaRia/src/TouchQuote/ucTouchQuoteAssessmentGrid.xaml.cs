@@ -22,12 +22,7 @@ using System.Windows.Media.Imaging;
 using System.Windows.Shapes;
 using System.Xml;
 using LineItemControl = DorroTo.LineItemControl;
-using ApplicationObject = ZALDETIA.ApplicationObject;
-using CommonLibrary = ZALDETIA.CommonLibrary;
 using Task = System.Threading.Tasks.Task;
-using HelperClasses = ZALDETIA.HelperClasses;
-using CallOldParadigm = ZALDETIA.CallOldParadigm;
-using UpdatePK = ZALDETIA.UpdatePK;
 using GeneralUIResources = ZALDETIA.GeneralUI.GeneralUIResources;
 
 namespace WeltaRia.TouchQuote

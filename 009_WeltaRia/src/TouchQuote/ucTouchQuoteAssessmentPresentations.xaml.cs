@@ -15,8 +15,6 @@ using Wpf = ZALDETIA.CommonLibrary.UI;
 using System.Windows.Media.Imaging;
 using ZALDETIA.GeneralUI;
 using WeltaRia.CenterpointResources;
-using ApplicationObject = ZALDETIA.ApplicationObject;
-using GeneralUI = ZALDETIA.GeneralUI;
 using Strings = WeltaRia.CenterpointResources.Strings;
 using Task = System.Threading.Tasks.Task;
 

@@ -11,7 +11,6 @@ using System.Windows.Controls;
 using System.Windows.Data;
 using System.Windows.Media.Animation;
 using System.Windows.Shapes;
-using GeneralUI = ZALDETIA.GeneralUI;
 
 namespace WeltaRia.TouchQuote
 {

@@ -1,4 +1,3 @@
-using ZALDETIA.SchedulerNET.DataRetrieval;
 using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;

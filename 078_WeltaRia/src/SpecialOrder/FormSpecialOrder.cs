@@ -210,7 +210,7 @@ namespace WeltaRia.SpecialOrder
 				// not in SpecialOrder and the line is not cancelled. Configuration and discounts
 				// stay available, but the BOM, drawing, prices, approval, expiry and status are
 				// locked.
-				if (bEditUnitOnly || (oQuote.Status != QuoteStatus.SpecialOrder && oLI.specialOrderStatus != SpecialOrderStatus.Cancelled))
+				if (bEditUnitOnly || (oQuote.Status != QuoteStatus.SpecialOrder && oLI.specialOrderStatus != SpecialOrderStatus.Canceled))
 				{
 					this.butBOM.Enabled = false;
 					this.butDrawing.Enabled = false;
@@ -228,7 +228,7 @@ namespace WeltaRia.SpecialOrder
 					this.checkNeverExpire.Enabled = false;
 					this.comboStatus.Enabled = false;
 				}
-				else if (oLI.specialOrderStatus == SpecialOrderStatus.Cancelled)
+				else if (oLI.specialOrderStatus == SpecialOrderStatus.Canceled)
 				{
 					this.butSave.Text = "Save";
 				}
@@ -704,10 +704,10 @@ namespace WeltaRia.SpecialOrder
 
 			// The schema version must match the database layout. The new schema is used only when
 			// the configuration switch is on.
-			QuoteRowSchemaVersions oQuoteRowSchemaVersion = QuoteRowSchemaVersions.OldSchema;
+			QuoteRowSchemaVersions oQuoteRowSchemaVersion = QuoteRowSchemaVersions.VersionOne;
 			if (AppObject.AppConfig.SwitchToLatestDBSchemaVersion)
 			{
-				oQuoteRowSchemaVersion = QuoteRowSchemaVersions.NewSchema;  // get rows from the new quote row schema
+				oQuoteRowSchemaVersion = QuoteRowSchemaVersions.VersionTwo;  // get rows from the new quote row schema
 			}
 
 			clsQuotation oTempQuote = AppObject.RemoteDataAccessSQL.LoadQuote(this.gQuoteID, oQuoteRowSchemaVersion);
@@ -757,7 +757,7 @@ namespace WeltaRia.SpecialOrder
 				{
 					foreach (QuoteTask oQuoteTask in this.comboStatus.Items)
 					{
-						if ((oQuoteTask.Status == QuoteTaskStatuses.Assigned) || (oQuoteTask.Status == QuoteTaskStatuses.In_Progress))
+						if ((oQuoteTask.Status == QuoteTaskStatuses.Assigned) || (oQuoteTask.Status == QuoteTaskStatuses.InProgress))
 						{
 							this.comboStatus.SelectedItem = oQuoteTask;
 							this.m_oCurrentTask = oQuoteTask;
@@ -854,7 +854,7 @@ namespace WeltaRia.SpecialOrder
 					if ((oQuoteTask.Type == TaskTypes.EngineerAssignment) && oQuoteTask.LineItemID == oLI.LineItemID)
 					{						
 						if (oQuoteTask.Status == QuoteTaskStatuses.Assigned ||
-							oQuoteTask.Status == QuoteTaskStatuses.In_Progress)
+							oQuoteTask.Status == QuoteTaskStatuses.InProgress)
 						{
 							this.m_bEngineeringComplete = false;
 							comboStatus.Items.Add(oQuoteTask);
@@ -921,8 +921,8 @@ namespace WeltaRia.SpecialOrder
 		{
 			bool bRemove = false;
 			if (oLI.SpecialOrderApproval && MessageBox.Show(this,
-			  Strings.ThisLineHasAlreadyBeenApprovedDoYouWantToRemoveTheApproval,
-			  Strings.Warning, 
+			  CenterpointQuoteControlsResources.Strings.ThisLineHasAlreadyBeenApprovedDoYouWantToRemoveTheApproval,
+			  CenterpointQuoteControlsResources.Strings.Warning, 
 			  MessageBoxButtons.YesNo) == DialogResult.Yes)
 			{
 				bRemove = true;
@@ -1054,7 +1054,7 @@ namespace WeltaRia.SpecialOrder
 		{
 			if (bEditUnitOnly == false)
 			{
-				if (this.oQuote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.SpecialOrder || this.oLI.specialOrderStatus == SpecialOrderStatus.Cancelled)
+				if (this.oQuote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.SpecialOrder || this.oLI.specialOrderStatus == SpecialOrderStatus.Canceled)
 				{
 					if (ValidData() == false)
 						return; // do not allow a special order submission if we do have data that we need
@@ -1116,7 +1116,7 @@ namespace WeltaRia.SpecialOrder
 			}
 			catch
 			{
-				ZALDETIABox.Show(Strings.InvalidPrice,Strings.Error);
+				ZALDETIABox.Show(CenterpointQuoteControlsResources.Strings.InvalidPrice,CenterpointQuoteControlsResources.Strings.Error);
 				bIsValid = false;
 			}
 
@@ -1126,7 +1126,7 @@ namespace WeltaRia.SpecialOrder
 			}
 			catch
 			{
-				ZALDETIABox.Show(Strings.InvalidPrice,Strings.Error);
+				ZALDETIABox.Show(CenterpointQuoteControlsResources.Strings.InvalidPrice,CenterpointQuoteControlsResources.Strings.Error);
 				bIsValid = false;
 			}
 
@@ -1135,7 +1135,7 @@ namespace WeltaRia.SpecialOrder
 				// Do not allow any approvals if there is still an error given.
 				if (textOrderFailed.Text.Trim().Length > 0)
 				{
-					ZALDETIABox.Show(Strings.ClearTheApprovalErrorMessageBeforeContinuing, Strings.Error);
+					ZALDETIABox.Show(CenterpointQuoteControlsResources.Strings.ClearTheApprovalErrorMessageBeforeContinuing, CenterpointQuoteControlsResources.Strings.Error);
 					bIsValid = false;
 				}
 
@@ -1153,7 +1153,7 @@ namespace WeltaRia.SpecialOrder
 								case SpecialOrderStatus.OfflineApprovalReceived:
 									if (this.comboApproval.SelectedIndex == 0) // make sure we are configured correctly
 									{
-										ZALDETIABox.Show(Strings.UnitMustBeApprovedBeforeGoingToNextStep, Strings.Error);
+										ZALDETIABox.Show(CenterpointQuoteControlsResources.Strings.UnitMustBeApprovedBeforeGoingToNextStep, CenterpointQuoteControlsResources.Strings.Error);
 										bIsValid = false;	
 									}
 									break;
@@ -1161,7 +1161,7 @@ namespace WeltaRia.SpecialOrder
 								case SpecialOrderStatus.Engineering_Ready_for_Approval:
 									if (oLI.SpecialOrderBOM == null || oLI.SpecialOrderBOM.Trim().Length == 0)
 									{
-										ZALDETIABox.Show(Strings.ABOMIsRequired, Strings.Error);
+										ZALDETIABox.Show(CenterpointQuoteControlsResources.Strings.ABOMIsRequired, CenterpointQuoteControlsResources.Strings.Error);
 										bIsValid = false;	
 									}
 									break;
@@ -1169,7 +1169,7 @@ namespace WeltaRia.SpecialOrder
 								case SpecialOrderStatus.SalesChangesComplete:
 									if (textDescription.Text == null || textDescription.Text.Trim().Length == 0)
 									{
-										ZALDETIABox.Show(Strings.ADescriptionIsRequired, Strings.Error);
+										ZALDETIABox.Show(CenterpointQuoteControlsResources.Strings.ADescriptionIsRequired, CenterpointQuoteControlsResources.Strings.Error);
 										bIsValid = false;
 									}
 									break;
@@ -1177,7 +1177,7 @@ namespace WeltaRia.SpecialOrder
 								case SpecialOrderStatus.DrawingComplete:
 									if (oLI.SpecialUnitDrawing == null || oLI.SpecialUnitDrawing.Length == 0)
 									{
-										ZALDETIABox.Show(Strings.ADrawingIsRequired, Strings.Error);
+										ZALDETIABox.Show(CenterpointQuoteControlsResources.Strings.ADrawingIsRequired, CenterpointQuoteControlsResources.Strings.Error);
 										bIsValid = false;
 									}
 									break;
@@ -1188,7 +1188,7 @@ namespace WeltaRia.SpecialOrder
 									// 0 when special pricing has not been set.
 									if (double.Parse(textPrice.Text) == 0)
 									{
-										ZALDETIABox.Show(Strings.PricingIsRequired, Strings.Error);
+										ZALDETIABox.Show(CenterpointQuoteControlsResources.Strings.PricingIsRequired, CenterpointQuoteControlsResources.Strings.Error);
 										bIsValid = false;
 									}
 									break;
@@ -1276,7 +1276,7 @@ namespace WeltaRia.SpecialOrder
 				{
 					if (CancelFinal)
 					{
-						oLI.specialOrderStatus = SpecialOrderStatus.CancelledFINAL;
+						oLI.specialOrderStatus = SpecialOrderStatus.Final_Canceled;
 						oLI.SpecialOrderDate = AppObject.RemoteDataAccessSQL.GetServerTime();
 					}
 					else
@@ -1535,8 +1535,8 @@ namespace WeltaRia.SpecialOrder
 					{	//canceled lines are skipped so they
 						//no longer hold up processing
 						if ( (oLI2.SpecialOrderUnit == true) &&
-							(oLI2.specialOrderStatus != SpecialOrderStatus.CancelledFINAL) &&
-							(oLI2.specialOrderStatus != SpecialOrderStatus.Cancelled) )
+							(oLI2.specialOrderStatus != SpecialOrderStatus.Final_Canceled) &&
+							(oLI2.specialOrderStatus != SpecialOrderStatus.Canceled) )
 						{
 							bCanProcess = false;
 
@@ -1675,7 +1675,7 @@ namespace WeltaRia.SpecialOrder
 
         private void butDiscounts_Click(object sender, EventArgs e)
         {
-			FormDiscount oF = new FormDiscount(oLI.Discounts,oLI.PricingModifiers, AppObject.User, oLI.ListPrice, false, 0, oLI.PricingModifiersCustomer,false, oLI.CostMods);
+			FormDiscount oF = new FormDiscount(oLI.PricingModifiers, oLI.Discounts, oLI.PricingModifiersCustomer, oLI.ListPrice, AppObject.User, AppObject.AppConfig, false, oLI.CostMods);
             oF.ShowDialog(this);
 
         }

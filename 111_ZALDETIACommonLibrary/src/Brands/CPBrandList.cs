@@ -22,6 +22,14 @@ namespace ZALDETIA.CommonLibrary.Brands
             return Exists(brand => brand.BrandID == brandID);
         }
 
+        /// <summary>
+        /// The brand with this ID, or null when the list holds none.
+        /// </summary>
+        public CPBrand GetByBrand(int brandID)
+        {
+            return Find(brand => brand.BrandID == brandID);
+        }
+
         public void LoadSerialization(XmlNode node)
         {
             Clear();

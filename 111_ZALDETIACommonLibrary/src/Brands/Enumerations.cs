@@ -50,7 +50,9 @@ namespace ZALDETIA.CommonLibrary.Brands
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         Configure = 22,
         // Named by 009 (Form1).
-        OutdoorBrandFilterByPackageRule = 23, OutdoorColorFilterByPackageRule
+        OutdoorBrandFilterByPackageRule = 23, OutdoorColorFilterByPackageRule,
+        // Named by 078 (new quote: the brand checked against the client picked).
+        ClientSelect = 25
     }
 
     /// <summary>

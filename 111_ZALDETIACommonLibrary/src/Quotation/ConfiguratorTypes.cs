@@ -158,6 +158,14 @@ namespace ZALDETIA.CommonLibrary
         ServiceLine,
         SettingsCalculator,
         SubQuote,
-        Wizard
+        Wizard,
+        // Named by 078 (billing info: the labor and freight lines).
+        LaborBucket, InventoryFreight, Freight,
+        // Named by 232 (line item master container: a connected accessory takes no markup of its own).
+        ConnectedAccessory,
+        // Named by 199 (an internal requisition's lines: stock to make, not a configured unit).
+        Task,
+        // Named by 062 (a scheduler component starts as not configured).
+        NonConfigured
     }
 }

@@ -36,6 +36,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Amount = 20, Percent = 21, Difference = 22, ErrorUnknown = 23, LineItemMargin = 24,
 		// Named by 009 (Form1).
 		Forward = 25,
-		DisplayCustomerPrice
+		DisplayCustomerPrice,
+		// Named by 232 (line item master container: a quote priced by sale price).
+		SalePrice
 	}
 }

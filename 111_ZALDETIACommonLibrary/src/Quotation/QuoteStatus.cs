@@ -169,6 +169,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         EngineeringWait,
         InProgress,
         // Named by 006 (special order screens: direct entry while the ordered quote is in engineering).
-        EngineeringOnOrder
+        EngineeringOnOrder,
+        // Named by 078 (MasterControl: a quote made from a template).
+        ConfiguredUsingTemplate
 	}
 }

@@ -165,6 +165,17 @@ namespace ZALDETIA.CommonLibrary
         public int Segment { get; set; }
         public int OrderType { get; set; }
         public int CurrentStepID { get; set; }
+        /// <summary>
+        /// The name of the step the quote is at (the step of Steps whose Order is CurrentStepID); its number when Steps does not hold it.
+        /// </summary>
+        public string CurrentStep
+        {
+            get
+            {
+                WorkflowStep step = Steps == null ? null : Steps[CurrentStepID];
+                return step != null ? step.Name : CurrentStepID.ToString();
+            }
+        }
         public DateTime LastUpdated { get; set; }
         public DateTime StartDate { get; set; }
         public int TotalDays { get; set; }

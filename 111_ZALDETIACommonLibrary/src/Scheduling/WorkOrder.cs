@@ -50,6 +50,12 @@ namespace ZALDETIA.CommonLibrary.Scheduling
         public PurchasedStatus CurrentPurchaseStatus { get; set; }
         public ScheduledStatus CurrentScheduledStatus { get; set; }
         public ConfiguratorTypes ConfiguratorType { get; set; }
+        // Named by 062 (Shipment sums it into the trailer load); loaded with the work order.
+        public double TotalWeight { get; set; }
+        // Named by 062 (MyUtilities: trailer area load, and whether work orders share a shipping zone and method).
+        public decimal TotalArea { get; set; }
+        public Guid ShippingZone2ID { get; set; }
+        public Guid ShippingMethod2ID { get; set; }
         public int PKVersion { get; set; }
         public int DropNumber { get; set; }
         public bool Checked { get; set; }

@@ -111,14 +111,14 @@ namespace ZALDETIA.SchedulerNET
 						if (purchaseOrders.Count > 1)
 						{
 							Dictionary<int, string> poNumbersLocked = new Dictionary<int, string>();
-							List<int> lockIDsAcquired = new List<int>();
+							List<string> lockIDsAcquired = new List<string>();
 							foreach (PurchaseOrder po in purchaseOrders)
 							{
 								//do not lock the one being edited - make sure no one else is either
 								if (po.PurchaseOrderID != purchaseOrderBeingEdited.PurchaseOrderID)
 								{
 									RequestLock(po.PurchaseOrderID, true);
-									if (m_oLockInfo.ExistingLockID != 0)
+									if (m_oLockInfo.ExistingLockID != "0")
 									{
 										// Keyed by order number, so Add throws if two orders on
 										// the shipment share a number.
@@ -129,7 +129,7 @@ namespace ZALDETIA.SchedulerNET
 									{
 										// No one else held this sibling order, so the lock just
 										// taken only served as a check and is dropped at once.
-										MasterLock.ReleaseLock(m_oSchedulerConfig.FENMEROConnectionString, m_oLockInfo.LockID);
+										MasterLock.ReleaseLock(m_oSchedulerConfig, m_oLockInfo.LockID);
 									}
 								}
 							}
@@ -154,12 +154,12 @@ namespace ZALDETIA.SchedulerNET
 									RequestLock(purchaseOrderBeingEdited.PurchaseOrderID, false);
 
 									//release the locks held on the other pos.
-									foreach (int lockID in lockIDsAcquired)
+									foreach (string lockID in lockIDsAcquired)
 									{
 										// These are the lock IDs held by other users on the
 										// sibling orders, which the warning tells the user will be
 										// released.
-										MasterLock.ReleaseLock(m_oSchedulerConfig.FENMEROConnectionString, lockID);
+										MasterLock.ReleaseLock(m_oSchedulerConfig, lockID);
 									}
 									// A hidden lock attempt that is refused sets DialogResult to
 									// Cancel, so this clears it to keep the form open after the
@@ -196,7 +196,7 @@ namespace ZALDETIA.SchedulerNET
 				string selectedVendorArgument = m_sSelectedVendor;
 				string selectedLocationArgument = m_sSelectedLocation;
 				//have to check for null here because if there is a design time error, this may be null even though it should never be.
-				int sublockId = this.m_oLockInfo != null && m_iPurchaseOrderID != 0 ? this.m_oLockInfo.LockID : 0;
+				int sublockId = this.m_oLockInfo != null && m_iPurchaseOrderID != 0 ? Convert.ToInt32(this.m_oLockInfo.LockID) : 0;
 				bool isReorder;
 
 				//if we are creating a new purchase order, don't let these be set, there is a problem with the race condition.
@@ -396,7 +396,7 @@ namespace ZALDETIA.SchedulerNET
 					WarnExpectedDateMayChange();
 
 					//When the items are added, the expected date for the purchase order may change.
-					this.purchaseOrderControlRevised1.AddPurchasedPartGroups(PurchasedPartsGroups, PurchaseOrderType.SpecialPart);
+					this.purchaseOrderControlRevised1.AddPurchasedPartGroups(PurchasedPartsGroups, PurchaseOrderType.SpecialOrder);
 				}
 			}
 
@@ -413,11 +413,11 @@ namespace ZALDETIA.SchedulerNET
 
 		private void RequestLock(int poID, bool HideDialog)
 		{
-			m_oLockInfo = MasterLock.RequestLock(m_oSchedulerConfig, m_clsAppObject.User.UserID, "CalnoVio", MasterTables.PurchaseOrder, poID, m_bAllowUnlock, false, HideDialog);
+			m_oLockInfo = MasterLock.RequestLock(m_oSchedulerConfig, m_clsAppObject.User.UserID.ToString(), "CalnoVio", MasterTables.PurchaseOrder, poID.ToString(), m_bAllowUnlock, false, HideDialog);
 			// LockID 0 means the lock was not granted. A null result leaves DialogResult as it
 			// was. Only a visible request marks _lockFailed; a hidden one sets just Cancel, which
 			// the shipment branch may clear again.
-			if (m_oLockInfo != null && m_oLockInfo.LockID == 0)
+			if (m_oLockInfo != null && m_oLockInfo.LockID == "0")
 			{
 				this.DialogResult = DialogResult.Cancel;
 				if (!HideDialog)
@@ -469,8 +469,8 @@ namespace ZALDETIA.SchedulerNET
 		{
 			SavePreferences();
 			// m_oLockInfo holds only the result of the most recent RequestLock call.
-			if (m_oLockInfo != null && m_oLockInfo.LockID != 0)
-				MasterLock.ReleaseLock(m_oSchedulerConfig.FENMEROConnectionString, m_oLockInfo.LockID);
+			if (m_oLockInfo != null && m_oLockInfo.LockID != "0")
+				MasterLock.ReleaseLock(m_oSchedulerConfig, m_oLockInfo.LockID);
 			base.OnClosing(e);
 		}
 

@@ -69,6 +69,90 @@ namespace ZALDETIA.GlobalChanges
         }
 
         /// <summary>
+        /// Global changes on a new alternate (the series twin: SeriesChangesStatic.RunSeriesChangesForAlternate). Without
+        /// options the user chooses them, as RunGlobalChanges for an alternate; with options (integrated mode) no form
+        /// shows: the lines they name (by the lines they were copied from), or every line the configurator of their type
+        /// can change, get them through the status window, with the given answer to keeping overridden prices. The quote
+        /// is not repriced here (the caller does that). affectedLineItemMasters: the lines changed.
+        /// </summary>
+        public static bool RunGlobalChangesForAlternate(ref List<Guid> affectedLineItemMasters, AProgrammingPoints programmingPoints, clsQuotation quote,
+            clsApplicationObject appObject, Form parentForm, ApplicationPrefs.KeepOverridePricesQuoteAnswer keepOverridePrices, GlobalChangeOptions changeOptions)
+        {
+            bool doUpdateLinesLogic = appObject.AppConfig.IntegrateUpdateLineItemsIntoAlternateOptionChanges;
+            if (changeOptions == null)
+            {
+                return RunGlobalChanges(true, false, false, out affectedLineItemMasters, doUpdateLinesLogic, programmingPoints, quote, appObject,
+                    parentForm.Icon, parentForm, !quote.StartedAsPO, keepOverridePrices, -1);
+            }
+
+            affectedLineItemMasters = null;
+            appObject.GetQuoteDirtyData(quote);
+            if (!programmingPoints.BeforeGlobalChanges(quote, appObject))
+                return false;
+
+            ConfiguratorStruct cs = appObject.LocalDataAccess.GetAllConfigurators(true, false).Find(c => c.ConfiguratorType == (int)changeOptions.ConfiguratorType);
+            if (cs == null)
+                return false;
+
+            DetermineLinesToChangeOnAlternate(changeOptions, cs, programmingPoints, quote, appObject);
+            affectedLineItemMasters = new List<Guid>();
+            // Nothing to change is no failure: the alternate is made as it is.
+            if (changeOptions.LineItemMastersToChange.Length == 0)
+                return true;
+
+            bool success = ShowStatusAndApplyChanges(changeOptions, keepOverridePrices ?? new ApplicationPrefs.KeepOverridePricesQuoteAnswer(), cs,
+                out affectedLineItemMasters, doUpdateLinesLogic, programmingPoints, quote, appObject, parentForm.Icon, parentForm, out bool accepted);
+            if (success && accepted && !programmingPoints.AfterGlobalChanges(quote, appObject))
+                success = false;
+            return success;
+        }
+
+        /// <summary>
+        /// The alternate's lines got new IDs when it was made: the lines the options name are found by the lines they
+        /// were copied from (changes chosen per line follow their line). Without named lines, every line with lines the
+        /// configurator can change.
+        /// </summary>
+        private static void DetermineLinesToChangeOnAlternate(GlobalChangeOptions changeOptions, ConfiguratorStruct cs, AProgrammingPoints programmingPoints,
+            clsQuotation quote, clsApplicationObject appObject)
+        {
+            List<LineItemsForMaster> lines = new List<LineItemsForMaster>();
+            Dictionary<int, GlobalChangeList> changes = changeOptions.SeparateChangesPerLIM ? new Dictionary<int, GlobalChangeList>() : changeOptions.Changes;
+            if (changeOptions.LineItemMastersToChange != null)
+            {
+                for (int i = 0; i < changeOptions.LineItemMastersToChange.Length; i++)
+                {
+                    LineItemsForMaster named = changeOptions.LineItemMastersToChange[i];
+                    foreach (clsLineItemMaster lim in quote.LineItemMasters)
+                    {
+                        if (lim.OriginalLineItemMasterID != named.LineItemMasterID)
+                            continue;
+                        if (changeOptions.SeparateChangesPerLIM && changeOptions.Changes.TryGetValue(i, out GlobalChangeList limChanges))
+                            changes[lines.Count] = limChanges;
+                        lines.Add(new LineItemsForMaster { LineItemMasterID = lim.LineItemMasterID, LineItemIDs = named.LineItemIDs });
+                        break;
+                    }
+                }
+            }
+            else
+            {
+                GCNewWorkFlow flow = new GCNewWorkFlow();
+                flow.Initialize(quote, programmingPoints, appObject);
+                foreach (clsLineItemMaster lim in quote.LineItemMasters)
+                {
+                    List<clsLineItem> candidates = flow.GetCandidateLinesForGlobalChanges(lim, cs.ConfiguratorID, (ConfiguratorTypes)cs.ConfiguratorType, false);
+                    if (candidates == null || candidates.Count == 0)
+                        continue;
+                    LineItemsForMaster limLines = new LineItemsForMaster { LineItemMasterID = lim.LineItemMasterID, LineItemIDs = new List<Guid>() };
+                    foreach (clsLineItem li in candidates)
+                        limLines.LineItemIDs.Add(li.LineItemID);
+                    lines.Add(limLines);
+                }
+            }
+            changeOptions.LineItemMastersToChange = lines.ToArray();
+            changeOptions.Changes = changes;
+        }
+
+        /// <summary>
         /// The status window applies the chosen changes line by line (its own method: the window is WPF). True when a
         /// change succeeded or a line was edited there, as after a configurator edit; accepted: the user accepted them.
         /// </summary>

@@ -10,6 +10,9 @@ using ZALDETIA.CommonLibrary.Brands;
 
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.AutoloaderMgr;
+using PKBrandDependenciesList = ZALDETIA.AutoloaderLib.PKBrandDependenciesList;
+using PKBrandDependencies = ZALDETIA.AutoloaderLib.PKBrandDependencies;
+using IncrementalPKTypes = ZALDETIA.AutoloaderLib.Shared.IncrementalPKTypes;
 
 namespace WeltaRia.PKManagement
 {
@@ -243,19 +246,19 @@ namespace WeltaRia.PKManagement
 
 			PKVersionInfoList pkList = null;
 			Cursor.Current = Cursors.WaitCursor;
-			// The server list is requested for the CenterPointCLT configurator and the current
+			// The server list is requested for the standard (window and door) configurator and the current
 			// user. On any other return code the list stays empty.
-			if (oAppObject.RemoteDataAccess.FillServerPKInfo(ref pkList, oAppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.CenterPointCLT), oAppObject.User.UserID) == SeldaVex.WebCommon.ReturnCodes.Success)
+			if (oAppObject.RemoteDataAccess.FillServerPKInfo(ref pkList, oAppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor), oAppObject.User.UserID) == WeltaRia.WebCommon.ReturnCodes.Success)
 			{
 				foreach(PKVersionInfo oInfo in pkList)
 				{
 					// A version is listed when it has no local entry or its folder check fails, so
 					// a version that is registered locally but fails the folder check is offered
 					// again.
-					if(!oAppObject.LocalDataAccess.CheckForPKVersion(oInfo.VersionID) || !oAppObject.LocalDataAccess.PKFolderExists(oInfo.ConfiguratorID, oInfo.PKVersion, null, true, ref brands, false))
+					if(!oAppObject.LocalDataAccess.CheckForPKVersion(oInfo.VersionID) || !oAppObject.LocalDataAccess.PKFolderExists(oInfo.ConfiguratorID, oInfo.Version, null, true, out brands, false))
 					{
 						System.Windows.Forms.ListViewItem item = new ListViewItem();
-						item.Text = oInfo.PKVersion.ToString();
+						item.Text = oInfo.Version.ToString();
 
 						// DateTime.MinValue stands for no release date and is shown as "N/A".
 						if (oInfo.ReleaseDate != DateTime.MinValue)
@@ -328,7 +331,7 @@ namespace WeltaRia.PKManagement
             {
                 bSuccess = false;
             }
-            else if (enumresult == PKDownloadResult.PKAlreadyExists)
+            else if (enumresult == PKDownloadResult.PKAlreadyExist)
             {
                 //bSuccess is true here
             }
@@ -365,7 +368,7 @@ namespace WeltaRia.PKManagement
             {
                 if (!pkInfo.Archived)
                 {
-                    selectedVersions.Add(pkInfo.PKVersion);
+                    selectedVersions.Add(pkInfo.Version);
                 }
                 else
                 {

@@ -12,6 +12,10 @@ using System.Globalization;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
+using PKBrandDependenciesList = ZALDETIA.AutoloaderLib.PKBrandDependenciesList;
+using PKBrandDependencies = ZALDETIA.AutoloaderLib.PKBrandDependencies;
+using IncrementalPKTypes = ZALDETIA.AutoloaderLib.Shared.IncrementalPKTypes;
+using CommonLibrary = ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.PKManagement
 {
@@ -321,7 +325,7 @@ namespace WeltaRia.PKManagement
             // This runs before LoadVersions, which reads the LastAccessed column.
             m_oAppObject.LocalDataAccess.SetAllPKLastAccessedDates();
 
-            m_eConfiguratorType = ConfiguratorTypes.Quote;
+            m_eConfiguratorType = ConfiguratorTypes.WindowAndDoor;
             m_gConfiguratorID = m_oAppObject.LocalDataAccess.GetConfiguratorID(m_eConfiguratorType);
 
             LoadVersions();
@@ -683,7 +687,7 @@ namespace WeltaRia.PKManagement
             // application folder.
             if (this.m_oAppObject.AppConfig.UseSharedAppFolderForTerminalServices && CommonLibrary.TerminalServer.TerminalServer.IsTerminalSession())
             {
-                if (BrandsHelper.Exists_PPlusDBFile(m_oAppObject.AppConfig.TerminalServerDatabaseDirectory + @"\" + config.WorkingPath + @"\pk" + config.PKVersion.ToString()) != BrandDatabaseType.NoDB)
+                if (BrandsHelper.Exists_PPlusDBFile(m_oAppObject.AppConfig.TerminalServerDatabaseDirectory + @"\" + config.WorkingPath + @"\pk" + config.PKVersion.ToString()) != BrandDatabaseType.NotFound)
                 {
                     bPKExists = true;
                 }
@@ -694,7 +698,7 @@ namespace WeltaRia.PKManagement
             }
             else
             {
-                if (BrandsHelper.Exists_PPlusDBFile(m_sCenterpointPath + @"\" + config.WorkingPath + @"\pk" + config.PKVersion.ToString()) != BrandDatabaseType.NoDB)
+                if (BrandsHelper.Exists_PPlusDBFile(m_sCenterpointPath + @"\" + config.WorkingPath + @"\pk" + config.PKVersion.ToString()) != BrandDatabaseType.NotFound)
                 {
                     bPKExists = true;
                 }

@@ -20,6 +20,7 @@ namespace ZALDETIA.Contacts
         private readonly TextBox txtName = new TextBox(), txtFirstName = new TextBox(), txtLastName = new TextBox(), txtAddr1 = new TextBox(),
             txtAddr2 = new TextBox(), txtCity = new TextBox(), txtState = new TextBox(), txtZip = new TextBox(), txtPhone = new TextBox(),
             txtMobile = new TextBox(), txtFax = new TextBox(), txtEmail = new TextBox();
+        private readonly CheckBox m_chkCreateContact = new CheckBox { Text = "Save as a contact", AutoSize = true, Visible = false };
         private ClientsStruct m_oContact = new ClientsStruct();
 
         public frmContacts(Icon FormIcon, clsDataAccess DataAccess, clsUser User, bool DiscountCodesVisible, bool UseCustomerListPriceCodes,
@@ -55,6 +56,24 @@ namespace ZALDETIA.Contacts
             Controls.Add(m_oButtons);
             AcceptButton = btnOK;
             CancelButton = btnCancel;
+        }
+
+        /// <summary>
+        /// With ShowCreateContact a check box beside the buttons asks whether the contact is also to be saved
+        /// (CreateContactChecked, off at first); 009's new quote reads it after OK.
+        /// </summary>
+        public frmContacts(Icon FormIcon, clsDataAccess DataAccess, clsUser User, bool DiscountCodesVisible, bool UseCustomerListPriceCodes,
+            string ContactName, clsApplicationObject AppObject, AProgrammingPoints ProgrammingPoints, bool ShowCreateContact)
+            : this(FormIcon, DataAccess, User, DiscountCodesVisible, UseCustomerListPriceCodes, ContactName, AppObject, ProgrammingPoints)
+        {
+            m_chkCreateContact.Visible = ShowCreateContact;
+            m_oButtons.Controls.Add(m_chkCreateContact);
+        }
+
+        /// <summary>Whether the user ticked the check box to save the contact.</summary>
+        public bool CreateContactChecked
+        {
+            get { return m_chkCreateContact.Checked; }
         }
 
         /// <summary>The contact shown; read back after OK for the edited values.</summary>

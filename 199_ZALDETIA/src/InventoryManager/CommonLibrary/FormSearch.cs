@@ -14,10 +14,7 @@ using DorroTo;
 using DorroTo.VirtualListView;
 using ZALDETIA.SchedulerNET;
 using ZALDETIA.User;
-using ZALDETIA.View;
-using ZALDETIA.WorkCenterDB;
 using ZALDETIA.CommonLibrary.Purchasing;
-using ZALDETIA.CommonLibrary.Collections;
 using ZALDETIA.CommonLibrary.Inventory;
 using ZALDETIA.InventoryManager.CommonLibrary.Properties;
 using ZALDETIA.SchedulerNET.Containers;
@@ -468,7 +465,7 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
                 cbxSubLocation.Enabled = true;
                 cbxSubLocation.DisplayMember = "Name";
                 cbxSubLocation.ValueMember = "ID";
-                m_iLocationID = m_alBranches[cbxLocation.SelectedIndex - 1].BranchID;
+                m_iLocationID = m_alBranches[cbxLocation.SelectedIndex - 1].ID;
                 m_alSubLocations = m_oDataAccess.GetSubLocationsSorted(m_iLocationID);
                 for (int i = 0; i < m_alSubLocations.Count; i++)
                 {
@@ -672,7 +669,7 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
                     sb.Append("LEFT OUTER JOIN (SELECT ItemMasterID, SUM(OnHandQuantity) LOnHandQuantity, SUM(AvailableQuantity) LAvailableQuantity, SUM(CommitedQuantity) LCommitedQuantity, SUM(WIPQuantity) AS LWIPQuantity, SUM(OrderedQuantity) AS LOrderedQuantity, SUM(ScrapQty) AS LScrapQuantity, BR.Name AS BRName, BR.BranchID AS BRBranchID, IL.DefaultLocation AS DefaultLocation ");
                     sb.Append("FROM dbo.ItemLocations IL ");
                     sb.Append("INNER JOIN dbo.Branches BR ON BR.BranchID = IL.BranchID ");
-                    sb.Append("WHERE BR.BranchID = '" + m_alBranches[cbxLocation.SelectedIndex - 1].BranchID.ToString() + "' ");
+                    sb.Append("WHERE BR.BranchID = '" + m_alBranches[cbxLocation.SelectedIndex - 1].ID.ToString() + "' ");
                     sb.Append("GROUP BY IL.ItemMasterID, BR.Name, BR.BranchID, IL.DefaultLocation) AA ON AA.ItemMasterID = IM.ID ");
 
                 }
@@ -823,7 +820,7 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
                 {
                     AddWhereOrAnd(sb,ref addedWhere);
                     Branch branch = m_alBranches[cbxLocation.SelectedIndex - 1];
-                    sb.Append("IM.ID IN (SELECT ItemMasterID FROM dbo.ItemLocations WHERE BranchID = '" + branch.BranchID.ToString() + "'");
+                    sb.Append("IM.ID IN (SELECT ItemMasterID FROM dbo.ItemLocations WHERE BranchID = '" + branch.ID.ToString() + "'");
                 }
                 else
                 {
@@ -1085,12 +1082,12 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
 
                     if (m_eCallMenuType == CallMenuTypes.LocationTransfer)
                     {
-                        m_iLocationID = ((Branch)cbxLocation.Items[cbxLocation.SelectedIndex]).BranchID;
+                        m_iLocationID = ((Branch)cbxLocation.Items[cbxLocation.SelectedIndex]).ID;
                     }
                 }
                 else
                 {
-                    m_iLocationID = ((Branch)cbxLocation.Items[cbxLocation.SelectedIndex]).BranchID;
+                    m_iLocationID = ((Branch)cbxLocation.Items[cbxLocation.SelectedIndex]).ID;
                     if (m_oDataAccess.GetItemLocationWithParentBranch(((InventoryItem)lvi.Tag).ItemID, m_iLocationID).QuantityOnHand > 0)
                     {
                         SelectedItemMasterIDs.Add(((InventoryItem)lvi.Tag).ItemID);
@@ -1905,7 +1902,7 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
 
                 if (m_oDataAccess != null && m_oDataAccess.User != null)
                 {
-                    dao = (DataAccessObject) m_oDataAccess.User.Account;
+                    dao = m_oDataAccess.User.AuthenticateObject as DataAccessObject;
                 }
 
                 ArrayList activeReportList = m_oDataAccess.GetReports(SchedulerActiveReportTypes.ItemMasterLabel, dao);

@@ -12,7 +12,6 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.SchedulerNET;
-using ZALDETIA.SharedClientLibrary.MasterLockCOM;
 using System.Threading.Tasks;
 
 #endregion

@@ -1,5 +1,5 @@
 // PKVersionInfoList / PKVersionInfo: missing from the first commit; written from their callers (072's FillServerPKInfo
-// loads the server's package versions of a configurator; 019 sorts them by Version).
+// loads the server's package versions of a configurator; 019 sorts them by Version and lists them).
 using System;
 using System.Collections.Generic;
 
@@ -12,6 +12,14 @@ namespace ZALDETIA.CommonLibrary
         public string Comment { get; set; }
         /// <summary>Whether the server has archived this version.</summary>
         public bool Archived { get; set; }
+        // Named by 019 (PK management's download list).
+        public Guid VersionID { get; set; }
+        /// <summary>DateTime.MinValue when the server gives none.</summary>
+        public DateTime ReleaseDate { get; set; }
+        /// <summary>A PKTypes value.</summary>
+        public int PKType { get; set; }
+        /// <summary>An IncrementalPKTypes value (AutoloaderLib).</summary>
+        public int IncrementalPKType { get; set; }
     }
 
     public class PKVersionInfoList : List<PKVersionInfo>

@@ -1,0 +1,14 @@
+// InternalShipmentStatus: missing from the first commit; written from its callers (Shipment and the shipping
+// screens): where a shipment between the company's own branches stands; NotInternal for a shipment to a customer.
+namespace ZALDETIA.SchedulerNET
+{
+    public enum InternalShipmentStatus
+    {
+        UNDEFINE = -1,
+        NotInternal = 0,
+        NewInternal,
+        NotShipped,
+        InTransit,
+        Received
+    }
+}

@@ -1,0 +1,60 @@
+// The scheduler's small types that its classes name and no file of the first commit declares; written from their callers
+// in this part (the names and members they use, nothing more).
+using System;
+
+namespace ZALDETIA.SchedulerNET
+{
+    /// <summary>The kind of a scheduler exception; ExceptionHandler.ShowException picks its message by it.</summary>
+    public enum ExceptionTypes
+    {
+        General,
+        Network,
+        ViewNotReady,
+        UserNotPermitted,
+        LockViolation
+    }
+
+    /// <summary>A scheduler exception as ExceptionHandler shows it.</summary>
+    public interface IException
+    {
+        ExceptionTypes ExceptionType { get; set; }
+        string ExceptionSource { get; set; }
+        string ErrorSource { get; }
+        string ErrorMsg { get; }
+        Exception InnerExcept { get; }
+    }
+
+    /// <summary>The date a scheduled batch selects its work orders by.</summary>
+    public enum FilterTypeDateSchedule
+    {
+        PlanShipDate,
+        ShipDate,
+        PCD,
+        DesignReleaseDate,
+        queueDate
+    }
+
+    /// <summary>The scheduler tab a user's preferences reopen on.</summary>
+    public enum CurrentTab
+    {
+        Scheduler,
+        Shipping,
+        WorkOrder
+    }
+
+    /// <summary>How often an alert recurs (a new alert type recurs daily).</summary>
+    public enum AlertRecurrenceType
+    {
+        Daily
+    }
+
+    /// <summary>How a data definition lays out its records; no file names a pattern, so only the default exists.</summary>
+    public enum DataDefinitionRecordPattern
+    {
+    }
+
+    /// <summary>The customer a group of work orders belongs to; held by CustomerWorkOrders, no file reads its members.</summary>
+    public class CustomerInfo
+    {
+    }
+}
