@@ -1064,11 +1064,11 @@ namespace WeltaRia
 
             switch (eValidationType)
             {
-                case baseMainControl.ValidationType.Submit:
+                case baseMainControl.ValidationType.Certify:
                     sTitle = CenterpointResources.Strings.CertificationValidation;
                     sRequestType = CenterpointResources.Strings.SubmitQuote;
                     break;
-                case baseMainControl.ValidationType.CashDeposit:
+                case baseMainControl.ValidationType.CashDeposits:
                     sTitle = CenterpointResources.Strings.CashDepositValidation;
                     sRequestType = CenterpointResources.Strings.CashDeposit;
                     break;
@@ -1078,7 +1078,7 @@ namespace WeltaRia
 
             // HeaderErrors answering Yes means ignore the errors and continue. Any other result
             // keeps them blocking.
-            HeaderErrors frmHeaderError = new HeaderErrors(this.QuoteHeaderErrors(oQuote.QuotationID), this.ParentForm.Icon, sTitle, sRequestType, this.m_oAppObject);
+            WeltaRia.ClientApplication.HeaderErrors frmHeaderError = new WeltaRia.ClientApplication.HeaderErrors(this.QuoteHeaderErrors(oQuote.QuotationID), this.ParentForm.Icon, sTitle, sRequestType, this.m_oAppObject);
             if (frmHeaderError.ShowDialog(this) != DialogResult.Yes)
             {
                 bIgnoreError = false;
@@ -1236,6 +1236,43 @@ namespace WeltaRia
         #endregion
 
         #region Public Worksheet Methods
+
+        /// <summary>
+        /// Keeps what the quote tabs need (application object, contacts, quote verification, programming points) and
+        /// shows the start page: a web view on the start tab navigating to StartUrl, with the first-page programming
+        /// points and new-window handling hooked. An empty URL shows no page (the start tab goes where the
+        /// configuration hides it). Then the workflow queue or custom items tab is set up.
+        /// </summary>
+        public void InitializeAndDisplayStartPage(clsApplicationObject AppObject, ZALDETIA.Contacts.clsContacts Contacts,
+            QuoteVerificationHelper QVH, AProgrammingPoints ProgrammingPoints, string StartUrl)
+        {
+            m_oAppObject = AppObject;
+            m_oContacts = Contacts;
+            m_oQVH = QVH;
+            m_oProgrammingPoints = ProgrammingPoints;
+
+            if (string.IsNullOrEmpty(StartUrl))
+            {
+                if (m_oAppObject.AppConfig.HideStartPageTab)
+                {
+                    m_tcQuoteLevel.TabPages.Remove(tpStart);
+                    this.StartRemoved = true;
+                }
+            }
+            else
+            {
+                webView = new ctlParadigmWebView();
+                webView.Dock = DockStyle.Fill;
+                webView.BeforeFirstPageLoad += webView_BeforeFirstPageLoad;
+                webView.AfterFirstPageLoad += webView_AfterFirstPageLoad;
+                webView.SpawnNewBrowser += webView_SpawnNewBrowser;
+                tpStart.Controls.Add(webView);
+                webView.Navigate(StartUrl);
+            }
+
+            // The workflow queue or custom items tab follows the start page (Form1 sets WorkflowHelper first).
+            DetermineWhetherToDisplayWorkflowQueueAndCustomItemsTabs();
+        }
 
         private bool webView_BeforeFirstPageLoad()
         {

@@ -5,5 +5,7 @@ public enum RelatedQuotesImportingMode
 {
     ASK,
     NEVER,
-    ALWAYS
+    ALWAYS,
+    // Named by Form1 (a stored choice of its own, read beside ASK).
+    WITHPROMPT
 }

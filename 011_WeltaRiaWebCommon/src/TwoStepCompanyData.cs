@@ -118,6 +118,8 @@ namespace WeltaRia.WebCommon
         }
 
         public string CompanyIntegrationID2 { get; set; }
+        /// <summary>The company's sales rep (214 formNewClient lists a company without one under its parent's); not serialized.</summary>
+        public Guid SalesRepID { get; set; }
         public Guid ClientID
         {
             get

@@ -129,7 +129,9 @@ namespace ZALDETIA.IDataAccess
         LockedByThisUser = LockedByCurrentUser, LOCKED_BY_SAME_USER = LockedByCurrentUser, LOCKED_BY_OTHER_USER = LockedByAnotherUser,
         StagedForProcess = LockedForProcessing, LOCKED_IN_PROCESS = LockedForProcessing, LOCKED_BY_3PP = 22, LOCKED_UPDATE_PENDING = 23,
         // Named by 009 (Form1).
-        UnLocked = Unlocked, CheckedOutByMe = 24, GeneralLockFailed, ProcessingControl, ProcessingControlEngineering, ReadOnly, UserOpened
+        UnLocked = Unlocked, CheckedOutByMe = 24, GeneralLockFailed, ProcessingControl, ProcessingControlEngineering, ReadOnly, UserOpened,
+        // appended for 078 MasterControlQoute (h078b)
+        New = 30,
     } // End of enum LockReason
 
     /// <summary>
@@ -183,7 +185,9 @@ namespace ZALDETIA.IDataAccess
         // Members the business logic names (appended).
         Installation_Charge_Groups = 504,
         // Named by 009 (Form1).
-        FormManageInstallationCharges = 505
+        FormManageInstallationCharges = 505,
+        // Named by 029 (copying installation charges to clients): the client's user-defined units of measure.
+        User_Defined_UOM = 506
     }
     #endregion
 

@@ -401,7 +401,7 @@ namespace ZALDETIA.QuoteManagement
             }
             else
             {
-                m_oAppObject.RemoteDataAccess.GetAllOtherReorderLinesForLineItemMaster(aSelectedLimIds, ref colOtherLines);
+                m_oAppObject.RemoteDataAccess.GetAllOtherReorderLinesForLineItemMaster(aSelectedLimIds, out colOtherLines);
             }
 
             // The grid is rebuilt on each call and never appended to.
@@ -433,11 +433,11 @@ namespace ZALDETIA.QuoteManagement
                 Cursor.Current = Cursors.WaitCursor;
                 if (m_oAppObject.User.Manufacturer)
                 {
-                    bFound = m_oAppObject.RemoteDataAccessSQL.FindQuoteForWarrantyInfo(prevOrderNumber, ref quoteID, ref strMultipleOrderNumbers);
+                    bFound = m_oAppObject.RemoteDataAccessSQL.FindQuoteForWarrantyInfo(prevOrderNumber, out quoteID, out strMultipleOrderNumbers);
                 }
                 else
                 {
-                    m_oAppObject.RemoteDataAccess.FindQuoteForWarrantyInfo(prevOrderNumber, ref quoteID, ref strMultipleOrderNumbers);
+                    m_oAppObject.RemoteDataAccess.FindQuoteForWarrantyInfo(prevOrderNumber, out quoteID, out strMultipleOrderNumbers);
                     // This call returns no result flag, so "found" means a non-empty quote ID came
                     // back.
                     bFound = (quoteID != Guid.Empty);

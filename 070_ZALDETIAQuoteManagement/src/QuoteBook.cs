@@ -51,6 +51,21 @@ namespace ZALDETIA.QuoteManagement
 			m_oAppObject = oAppObject;
 		}
 
+        /// <summary>
+        /// The quote to save and book, or null when the quote header does not meet the requirements
+        /// for submitting (the caller, which holds the header controls, validates them and then lists
+        /// the header errors). The header change time is stamped here, as certify and contract do
+        /// once the header has validated.
+        /// </summary>
+        public clsQuotation PrepareQuoteForBook(clsQuotation oQuote, bool bHeaderRequirementsMet, clsApplicationObject oAppObject)
+        {
+            if (oQuote == null || !bHeaderRequirementsMet)
+                return null;
+
+            oQuote.LastQuoteHeaderChange = DateTime.Now;
+            return oQuote;
+        }
+
 
         /// <summary>
         /// Runs two server steps, each on a pool thread behind a modal progress dialog: first it

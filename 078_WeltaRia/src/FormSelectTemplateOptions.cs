@@ -26,6 +26,16 @@ namespace WeltaRia
         {
         }
 
+        /// <summary>The line items toolbar's Template button: the options of the quote's own template, changed in place
+        /// (read only when the quote is).</summary>
+        public FormSelectTemplateOptions(TemplateInfo templateInfo, bool readOnly, ZALDETIA.CommonLibrary.Quotation.clsQuotation quote,
+            clsApplicationObject appObject, WeltaRia.ProgrammingPoints.LineItemControlSettings settings, bool useReturnService)
+            : this(templateInfo, appObject, true)
+        {
+            treeOptions.Enabled = !readOnly;
+            btnOK.Enabled = !readOnly;
+        }
+
         public FormSelectTemplateOptions(TemplateInfo templateInfo, clsApplicationObject appObject, bool changingOptions)
         {
             m_oTemplateInfo = templateInfo;

@@ -17,3 +17,7 @@ global using CustomUIFramework = global::ZALDETIA.CustomUIFramework;
 global using Security = global::ZALDETIA.CommonLibrary.Security;
 global using WorkflowProject = global::ZALDETIA.WorkflowProject;
 global using WorkflowProjectResource = global::ZALDETIA.WorkflowProject.WorkflowProjectResource;
+global using Quotation = global::ZALDETIA.CommonLibrary.Quotation;
+global using GlobalChanges = global::ZALDETIA.GlobalChanges;
+global using UpdatePK = global::ZALDETIA.UpdatePK;
+global using StockUnitConfigurator = global::ZALDETIA.StockUnitConfigurator;

@@ -681,7 +681,7 @@ namespace WeltaRia
             else
 			{
                 bool callBackRequired = false;
-                if (AppObject.RemoteDataAccess.DealerCallBackNeedsQuestion(DealerVendorID, out callBackRequired, AppConfig.DealerCallBackQuestionFrequency) == ReturnCodes.Success)                
+                if (AppObject.RemoteDataAccess.DealerCallBackNeedsQuestion(DealerVendorID, ref callBackRequired, AppConfig.DealerCallBackQuestionFrequency) == ReturnCodes.Success)                
 				{
                     if (callBackRequired)
                     {

@@ -34,7 +34,7 @@ namespace WeltaRia
             // Editing is allowed only when the application is enabled, the quote is not canceled
             // and the control is not read-only. New Line and Preferences depend on this flag
             // alone.
-            bool quoteNotReadOnly = (!applicationDisabled && m_oQuote.Cancled != Quotation.CanceledStatus.Cancled && !ReadOnly);
+            bool quoteNotReadOnly = (!applicationDisabled && m_oQuote.Cancled != Quotation.CanceledStatus.Canceled && !ReadOnly);
 
             this.tsbtnNewLine.Enabled = quoteNotReadOnly;
             this.tsbtnPreferences.Enabled = quoteNotReadOnly;
@@ -57,11 +57,11 @@ namespace WeltaRia
                 this.tsbtnCopyLineSplit.Enabled =
                 ZALDETIA.HelperClasses.CopyLineHelper.LineCanBeCopiedProactive(
                     quote: m_oQuote,
-                    containerLim: limSelectedContainer,
-                    containerLi: liSelected,
+                    lineItemMaster: limSelectedContainer,
+                    lineItem: liSelected,
                     appObject: AppObject,
-                    quoteReadOnly: ReadOnly,
-                    multiLine: !lineItemMasterContainer.QuoteView);
+                    inReadOnlyMode: ReadOnly,
+                    calledFromPurchaseView: !lineItemMasterContainer.QuoteView);
 
             // In order to edit a custom product from the SAW2 customizer,
             // it must have been created by an internal user and have a manufacturer in the database.
@@ -266,13 +266,13 @@ namespace WeltaRia
 					this.tsbtnDeleteLine.Enabled =
 						LineItemMasterHelper.LineCanBeDeleted(
 							quote: this.m_oQuote,
-							limSelectedContainer: limSelectedContainer,
+							lim: limSelectedContainer,
 							li: liSelected,
 							appObject: this.AppObject,
 							programmingPoints: this.m_oProgrammingPoints,
-							readOnly: this.ReadOnly,
-                            applicationDisabled: applicationDisabled,
-                            linesAddedThisSession: this.m_oLineItemMastersAddedThisSession);
+							inReadOnlyMode: this.ReadOnly,
+                            applicationIsDisabled: applicationDisabled,
+                            newLineItemMasters: this.m_oLineItemMastersAddedThisSession);
 
                     this.tsbtnBuildMore.Enabled = true;
 
@@ -281,7 +281,7 @@ namespace WeltaRia
 					// manufacturer with the install-lines right) get Edit only.
 					if (this.ReadOnly
 					    || (null != liSelected
-					        && (Quotation.CanceledStatus.Cancled == liSelected.Canceled || liSelected.Deleted)))
+					        && (Quotation.CanceledStatus.Canceled == liSelected.Canceled || liSelected.Deleted)))
                     {
                         if (liSelected != null
                             && (liSelected.ConfiguratorType == ConfiguratorTypes.SpecialOrder
@@ -435,7 +435,7 @@ namespace WeltaRia
 
                 // Favorites apply only to Normal configurator lines, checked on the master's first
                 // line or on the selected line.
-                if (limSelectedContainer != null && limSelectedContainer.LineItems.Count > 0 && limSelectedContainer.LineItems[0].ConfiguratorType == ConfiguratorTypes.Normal
+                if (limSelectedContainer != null && limSelectedContainer.LineItems.Count > 0 && ((clsLineItem)limSelectedContainer.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Normal
                     || liSelected != null && liSelected.ConfiguratorType == ConfiguratorTypes.Normal)
                 {
                     tsbnFavoriteProduct.Enabled = this.AppObject.AppConfig.EnableMyFavorites;
@@ -564,7 +564,7 @@ namespace WeltaRia
             this.tsbtnCustomerCancel.Enabled = true;
 
             //Handle Quote Canceled, everything is disabled
-            if (m_oQuote.Cancled == Quotation.CanceledStatus.Cancled)
+            if (m_oQuote.Cancled == Quotation.CanceledStatus.Canceled)
             {
                 tsbtnCancelLine.Enabled = false;
                 tsbtnCustomerCancel.Enabled = false;
@@ -718,9 +718,9 @@ namespace WeltaRia
                 // override it. This runs last so its changes win.
                 ProgrammingPoints.CustomizeLineItemControlToolbarItemsParameters customizeLineItemControlToolbarItemsParameters =
                     new ProgrammingPoints.CustomizeLineItemControlToolbarItemsParameters(
-                        Application: this.AppObject,
-                        Quote: this.m_oQuote,
-                        ContainerLim: limSelectedContainer);
+                        appObject: this.AppObject,
+                        quote: this.m_oQuote,
+                        selectedLineItemMaster: limSelectedContainer);
 
                 // Build a list of attribute objects based on the toolstrip items.
                 foreach (ToolStripItem toolStripItem in toolStripLineItems.Items)
@@ -878,7 +878,7 @@ namespace WeltaRia
                     // without any price update.
                     if (sc.Name.Equals(AppObject.AppConfig.QuoteClientMarkupSetupChargeName) && AppObject.AppConfig.QuoteClientMarkupSetupChargeZeroCustomerPrice)
                     {
-                        lim.LineItems[0].CustomerListPrice = 0; // since we never called update function
+                        ((clsLineItem)lim.LineItems[0]).CustomerListPrice = 0; // since we never called update function
                     }
                     this.wpfLineItemControl.LineItemContainer.AddLineItemMaster(lim);
                     // Each added line is tracked so the next refresh can remove exactly these
@@ -908,7 +908,7 @@ namespace WeltaRia
                 foreach (clsLineItemMaster lim in this.m_oQuote)
                 {
                     // Only each master's first line is checked; masters with no lines are skipped.
-                    if (lim.LineItems.Count > 0 && lim.LineItems[0].SpecialOrderProcessComplete)
+                    if (lim.LineItems.Count > 0 && ((clsLineItem)lim.LineItems[0]).SpecialOrderProcessComplete)
                     {
                         boolRet = true;
                         break;

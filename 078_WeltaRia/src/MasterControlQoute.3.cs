@@ -195,7 +195,7 @@ namespace WeltaRia
                 lineItemMasterContainer.LineItemControlPO.OnSelectLineItemMaster += new OnSelectLineItemMasterHandler(LineItemControlPO_OnSelectLineItemMaster);
                 lineItemMasterContainer.LineItemControlPO.OnDeleteLineItemMaster += new OnDeleteLineItemMasterHandler(LineItemControlPO_OnDeleteLineItemMaster);
                 lineItemMasterContainer.LineItemControlPO.POQtyChanged += new OnPOQtyChanged(LineItemControlPO_POQtyChanged);
-                lineItemMasterContainer.LineItemControlPO.QuoteSetDirty += new OnQuoteSetDirtyHandler(LineItemControlPO_QuoteSetDirty);
+                lineItemMasterContainer.LineItemControlPO.QuoteSetDirty += new DorroTo.LineItemControl.OnQuoteSetDirtyHandler(LineItemControlPO_QuoteSetDirty);
                 lineItemMasterContainer.LineItemControlPO.POLineItemDragOut += new POLineItemEventHandler(lineItem1_DragOut);
                 lineItemMasterContainer.LineItemControlPO.ReorderFlagChecked += LineItemControlPO_ReorderFlagChecked;
             }
@@ -436,7 +436,7 @@ namespace WeltaRia
                                                 sbMessage.Append("Error: ");
                                                 break;
 
-                                            case PKConversionErrorLevels.Fatal:
+                                            case PKConversionErrorLevels.FatalError:
                                                 sbMessage.Append("Fatal Error: ");
                                                 break;
 

@@ -57,7 +57,7 @@ namespace WeltaRia
 					// A manufacturer user editing a line created in the ZALDETIAUser context may
 					// only replace its description through the dialog. The full service-line
 					// editor is not opened for it.
-					if (oServiceLine.UserContext == UserContexts.ZALDETIAUser && AppObject.User.UserContext == UserContexts.ManufacturerUser)
+					if (oServiceLine.UserContext == UserContexts.ZALDETIAUser && AppObject.User.UserContext == UserContexts.Manufacturer)
 					{
 						using (FormMakeServicedByManufacturer form = new FormMakeServicedByManufacturer(appIcon, oServiceLine.Description, false))
 						{
@@ -166,7 +166,7 @@ namespace WeltaRia
 				m_oEditItemShared.UpdateQuoteAfterLineChanges(m_oQuote, this.fCustomerDiscount);
 				this.LineItemEdited(oLIM.LineItemMasterID);
 
-				if (m_oQuote.Status == CommonLibrary.Quotation.QuoteStatus.Quote || m_oQuote.Status == CommonLibrary.Quotation.QuoteStatus.Order_Hold)
+				if (m_oQuote.Status == CommonLibrary.Quotation.QuoteStatus.Quote || m_oQuote.Status == CommonLibrary.Quotation.QuoteStatus.OrderHeld)
 				{
 					// Line-master numbers are reset on a quote that has never been ordered and is
 					// not a drop-ship order. For Quote and Order_Hold status,
@@ -419,7 +419,7 @@ namespace WeltaRia
 						}
 						return importCreated;
 					}
-					else if (oConfig.ConfiguratorType == (int)ConfiguratorTypes.ServiceConfig)
+					else if (oConfig.ConfiguratorType == (int)ConfiguratorTypes.SERVICE_CONFIG)
 					{
 						// Service masters are not reconfigured when their quantity changes.
 						oLIM.CallConfiguratorOnQtyChange = false;
@@ -801,7 +801,7 @@ namespace WeltaRia
 		private bool NewItemService(bool bInsert, ConfiguratorStruct oCS, CommonLibrary.Quotation.clsLineItemMaster oLIM, int iDealerVendorID)
 		{
 			// Guards against misuse. A non-service configurator produces no line.
-			if (oCS.ConfiguratorType != (int)ConfiguratorTypes.ServiceConfig)
+			if (oCS.ConfiguratorType != (int)ConfiguratorTypes.SERVICE_CONFIG)
 			{
 				return false;
 			}
@@ -819,7 +819,7 @@ namespace WeltaRia
 			{
 				oLIService.Number = oLIM.GreatestMinorNumber + 1;
 			}
-			oLIService.ConfiguratorType = ConfiguratorTypes.ServiceConfig;
+			oLIService.ConfiguratorType = ConfiguratorTypes.SERVICE_CONFIG;
 			// Stamped with the creator's context. EditServiceLine later refuses other
 			// organizations' edits and deletes based on it.
 			oLIService.UserContext = AppObject.User.UserContext;
@@ -866,7 +866,7 @@ namespace WeltaRia
 			if (oSelectedLIM != null && oServiceLine != null && oSelectedLIM.LineItems.Contains(oServiceLine))
 			{
 				// If this is an SSO quote, then service line deletion is fine
-				if (oServiceLine.ConfiguratorType == ConfiguratorTypes.ServiceConfig &&
+				if (oServiceLine.ConfiguratorType == ConfiguratorTypes.SERVICE_CONFIG &&
 					m_oQuote.ChildType == CommonLibrary.Quotation.ChildQuoteTypes.SelectCareQuote)
 				{
 					// We have to not allow deleting the last service line

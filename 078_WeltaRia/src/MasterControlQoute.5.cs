@@ -48,10 +48,10 @@ namespace WeltaRia
             // A copy-item activator is first offered to the programming point. If that handles it,
             // the method returns true whether or not a copy was made or the copy failed. A failed
             // copy only shows a message.
-            if (oCS.ConfiguratorType == ConfiguratorTypes.CopyItemActivator)
+            if (oCS.ConfiguratorType == (int)ConfiguratorTypes.CopyItemActivator)
             {
-                bool copyAcross;
-                if (m_oProgrammingPoints.ImportCustomNewLineItem(m_oQuote, oLIM, AppObject, out copyAcross))
+                bool copyAcross = false;
+                if (m_oProgrammingPoints.ImportCustomNewLineItem(m_oQuote, oLIM, AppObject, ref copyAcross))
                 {
                     if (copyAcross)
                     {
@@ -346,7 +346,7 @@ namespace WeltaRia
                                 // saved only when the lock reason is New. Any other reason, or a
                                 // lock error, shows the lock failure message. The lock is released
                                 // only on the path that took it.
-                                if (AppObject.RemoteDataAccess.GetQuoteLock(m_oQuote.QuotationID, AppObject.User.UserID, out sMsg) == ReturnCodes.NoError)
+                                if (AppObject.RemoteDataAccess.GetQuoteLock(m_oQuote.QuotationID, AppObject.User.UserID, ref sMsg) == ReturnCodes.SuccessNoErrors)
                                 {
                                     if (sMsg == LockReason.New.ToString())
                                     {
@@ -363,7 +363,7 @@ namespace WeltaRia
                                                     // cached locally. A later failure overwrites the
                                                     // message, so the last failure to happen is the one
                                                     // reported.
-                                                    if (AppObject.RemoteDataAccess.SaveLineLevelInstallationCharges(li.LineItemID, li.InstallationCharges, true, lim.LineItemMasterID, lim.HashCode, m_oQuote.QuotationID) != ReturnCodes.NoError)
+                                                    if (AppObject.RemoteDataAccess.SaveLineLevelInstallationCharges(li.LineItemID, li.InstallationCharges, true, lim.LineItemMasterID, lim.HashCode, m_oQuote.QuotationID) != ReturnCodes.SuccessNoErrors)
                                                         sMessage = "Changes could not be saved to the server.  Please try again later.";
                                                     else
                                                         if (!AppObject.LocalDataAccess.SaveLineToFileSystemForNonInvoicedCharge(m_oQuote, lim, bAllowCaching))
@@ -372,7 +372,7 @@ namespace WeltaRia
                                             }
                                         }
                                         bool bSave = false;
-                                        AppObject.RemoteDataAccess.GetQuoteUnLock(m_oQuote.QuotationID, out bSave);
+                                        AppObject.RemoteDataAccess.GetQuoteUnLock(m_oQuote.QuotationID, ref bSave);
                                     }
                                     else
                                         sMessage = Strings.UnableToObtainQuoteLockPleaseTryAgainLater;
@@ -648,8 +648,8 @@ namespace WeltaRia
             // setup charges, the user is told to make those changes in the setup charges tab.
             if (m_oQuote.SetupCharges.Count > 0)
             {
-                if (globalChangesPricingInfo.PriceChanges.CustomerIsTaxable != TaxExemptChanges.None
-                 || globalChangesPricingInfo.PriceChanges.DealerIsTaxable != TaxExemptChanges.None)
+                if (globalChangesPricingInfo.PriceChanges.CustomerIsTaxable != TaxExemptChanges.NoChange
+                 || globalChangesPricingInfo.PriceChanges.DealerIsTaxable != TaxExemptChanges.NoChange)
                 {
                     MessageBox.Show(this, Strings.TaxExemptChangesCanOnlyBeMadeInTheSetupChargesTab);
                 }

@@ -245,7 +245,7 @@ namespace WeltaRia
                 }
 
                 // The quote is marked dirty when the custom data changes.
-                oCustomLineItem.QuoteSetDirty += new OnQuoteSetDirtyHandler(QuoteSetDirtyCustom);
+                oCustomLineItem.QuoteSetDirty += new ZALDETIA.ICustomLineData.OnQuoteSetDirtyHandler(QuoteSetDirtyCustom);
             }
 
             return oCustomLineItem;

@@ -172,7 +172,7 @@ namespace WeltaRia
 			{
 				ProgrammingPoints.BeforeAttributeDisplayParams oParams = new ProgrammingPoints.BeforeAttributeDisplayParams(
 					ParentForm.Icon, m_oQuote, AppObject, !AppConfig.UseAttributesPKFiltering,
-					AppConfig.ShowNonVisibleAnswersInAttributeDisplay, null, null, null, false, true);
+					AppConfig.ShowNonVisibleAnswersInAttributeDisplay, null, null, null, false, true, false);
 				FormAttributeDisplay oFormAttributeDisplay
 					= new FormAttributeDisplay(
 						oParams.Icon, oParams.Quote, oParams.AppObject, oParams.GetAll, 
@@ -204,7 +204,7 @@ namespace WeltaRia
 				oFormAttributeDisplay.Dispose();
 
 				AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(
-					OperationType.AttributeDisplayActivated, true, ConfiguratorTypes.Unassigned, null);
+					OperationType.AttributeDisplayActivated, true, ConfiguratorTypes.Unassigned, null, false, null);
 			}
 			else if (e.ClickedItem.Equals(tsbtnDeleteLine))
 			{
@@ -353,7 +353,7 @@ namespace WeltaRia
 				QuotePrefs frmQuotePreferences =
 					new QuotePrefs(oLocalDataAccess
 						, AppObject.LocalDataAccess.GetAllConfigurators(false, true)[0]
-						, PreferenceTypes.Quote
+						, CommonLibrary.PreferenceTypes.Quote
 						, this.m_oQuote
 						, AppObject.User
 						, AppObject.AppConfig.DiscountCodesVisible
@@ -408,7 +408,7 @@ namespace WeltaRia
 			}
 			else if(e.ClickedItem.Equals(tsbtnDiscountCodes))
 			{
-				clsLineItemContainer oLineItemContainer = wpfLineItemControl.LineItemContainer.SelectedLineItem;
+				LineItemDisplayData oLineItemContainer = wpfLineItemControl.LineItemContainer.SelectedLineItem;
 				if (oLineItemContainer != null) //if no line item is selected then leave
 				{
 					oLIM = FindSelectedLIM();
@@ -427,7 +427,7 @@ namespace WeltaRia
 			}
 			else if(e.ClickedItem.Equals(tsbtnQuoteAttachments))
 			{
-				DisplayQuoteAttachmentsForm();
+				DisplayQuoteAttachmentsForm(null);
 			}
 			else if(e.ClickedItem.Equals(tsbtnViewAssessmentFields))
 			{
@@ -499,7 +499,7 @@ namespace WeltaRia
 				// press; otherwise it is cancelled.
 				if (oLIM.AllLinesCanceled && !oLIM.AllLinesVendorIndependentCanceled)
 				{
-					eCancelStatus = CanceledStatus.UnCanceled;
+					eCancelStatus = CanceledStatus.Uncanceled;
 				}
 				if (SetLineCancelledStatus(oLIM, eCancelStatus, false, false, fCustomerDiscount))
 				{
@@ -515,7 +515,7 @@ namespace WeltaRia
 				// The customer-cancel button toggles on the vendor-independent cancel flag only.
 				if (oLIM.AllLinesVendorIndependentCanceled)
 				{
-					eCancelStatus = CanceledStatus.UnCanceled;
+					eCancelStatus = CanceledStatus.Uncanceled;
 				}
 				if (SetLineCancelledStatus(oLIM, eCancelStatus, false, true, fCustomerDiscount))
 				{
@@ -625,7 +625,7 @@ namespace WeltaRia
 				QuoteVerificationPendingActions eViewOption = AppObject.RemoteDataAccessSQL.GetQuoteVerificationPendingActionForQuote(m_oQuote.QuotationID);
 				m_oQVH.CompleteVerification(eViewOption, m_oQuote, AppObject.User,
 					FormVerificationReport.DisplayVerificationReport,
-					isCurrentProcess: false);
+					ReadOnly: false);
 			}
 			else if(e.ClickedItem.Equals(tsbtnServiceQuote))
 			{
@@ -695,7 +695,7 @@ namespace WeltaRia
 			else if (e.ClickedItem.Equals(tsbtnQuotePromotions))
 			{
 				System.Windows.Window quotePromotionsWindow = new QuotePromotionsWindow(m_oQuote, AppObject, appIcon);
-				quotePromotionsWindow.SetWPFWindowWithWinFormsParentWindow(this.ParentForm);
+				UIHelper.SetWPFWindowWithWinFormsParentWindow(quotePromotionsWindow, this.ParentForm);
 				bool? stillSaved = quotePromotionsWindow.ShowDialog();
 				if (stillSaved is not null && (bool)stillSaved)
 				{
@@ -729,7 +729,7 @@ namespace WeltaRia
 
 					UpdatePKWPF oUpdatePK = new UpdatePKWPF(m_oQuote, AppObject, originalLIMList,
 						AppObject.AppConfig.SystemNameCustomerPriceSingular, System.Globalization.CultureInfo.CurrentCulture);
-					oUpdatePK.SetWPFWindowWithWinFormsParentWindow(this.FindForm());
+					UIHelper.SetWPFWindowWithWinFormsParentWindow(oUpdatePK, this.FindForm());
 					// The comparison window appears only when the snapshot differs from the
 					// repriced lines.
 					if (oUpdatePK.ChangesDetected)
@@ -908,7 +908,7 @@ namespace WeltaRia
 						Cursor = Cursors.Default;
 
 						AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(dtBuildAllStart, DateTime.Now,
-							TimedInfoOperation.BuildANumberOfVariationsOnALinesSeriesInMs, true, default(ConfiguratorTypes));
+							TimedInfoOperation.BuildANumberOfVariationsOnALinesSeriesInMs, true, default(ConfiguratorTypes), false);
 						AppObject.InsertPerformanceRecordOperationTotals(OperationType.BuildAllActivated,
 							true, default(ConfiguratorTypes), 1, false, selectedLine.BrandID);
 						// Activations are counted as one and the lines created are counted
@@ -929,7 +929,7 @@ namespace WeltaRia
 			}
 			else if (m_alCustomButtonNames != null && m_alCustomButtonNames.Count > 0 && m_alCustomButtonNames.Contains(e.ClickedItem.Name))
 			{
-				if (m_oCustomRegion.RegionEventAggregator != null && m_oCustomRegion.RegionEventAggregator.GetEvent<CenterpointQuoteControls.CustomUI.CustomToolstripEvent>().HasSubscribers)
+				if (m_oCustomRegion.RegionEventAggregator != null && m_oCustomRegion.RegionEventAggregator.GetEvent<CustomUI.CustomToolstripEvent>().HasSubscribers)
 				{
                     CustomToolstripEventParameters ctep = new CustomToolstripEventParameters
 					{
@@ -938,7 +938,7 @@ namespace WeltaRia
 						SelectedLIMs = this.GetSelectedLines()
 					};
 
-					m_oCustomRegion.RegionEventAggregator.GetEvent<CenterpointQuoteControls.CustomUI.CustomToolstripEvent>().Publish(ctep);
+					m_oCustomRegion.RegionEventAggregator.GetEvent<CustomUI.CustomToolstripEvent>().Publish(ctep);
 				}
 			}
 

@@ -53,7 +53,7 @@ namespace WeltaRia {
 			}
 			if (bOK) {
 				if (performanceDataStartTime != DateTime.MinValue && selectedItem != null) {
-					AddPerformanceDataObject.InsertPerformanceRecordTimed(performanceDataStartTime, DateTime.Now, TimedInfoOperation.CopyLineInQuote, cBrand: selectedItem.BrandID);
+					AddPerformanceDataObject.InsertPerformanceRecordTimed(performanceDataStartTime, DateTime.Now, TimedInfoOperation.CopyLineInQuote, true, default(ConfiguratorTypes), false, selectedItem.BrandID);
 				}
 			}
 			return bOK;

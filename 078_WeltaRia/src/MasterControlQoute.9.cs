@@ -229,7 +229,7 @@ namespace WeltaRia
                     // point and dirty flag run once at the end.
                     updateQuoteWorksheet = true;
                     break;
-                case LineItemEditType.QuantityChanged:
+                case LineItemEditType.Quantity:
                     float quantity = lineitemMaster.Quantity;
                     // If the text does not parse, TryParse sets quantity to 0 rather than keeping
                     // the current quantity assigned above, so a bad entry is applied as zero.
@@ -288,7 +288,7 @@ namespace WeltaRia
                             ZALDETIABox.Show(Strings.ThisLineMustBeEditedFromWithinTheVendorQuote, Strings.RequestValidation);
                     }
                     break;
-                case LineItemEditType.CustomPriceChanged:
+                case LineItemEditType.CustomerPrice:
                     {
                         // Setting the price without OverrideCustomerPrice would let later
                         // repricing overwrite it, so both are set before extended prices are
@@ -312,7 +312,7 @@ namespace WeltaRia
                         QuoteSetDirty(true, m_oQuote);
                     }
                     break;
-                case LineItemEditType.DealerPriceChanged:
+                case LineItemEditType.DealerPrice:
                     {
                         double newPrice = (double)newData.NewData;
                         // All repricing, events and dirty marking happen only when the override is
@@ -360,7 +360,7 @@ namespace WeltaRia
                     // Update Setup Charge line items (bounty) associated to the given line item
                     RefreshSetupChargeLineItems();
                     break;
-                case LineItemEditType.LineNumberChanged:
+                case LineItemEditType.LineNumber:
                     refreshLineItems = true;
                     this.QuoteSetDirty(true, m_oQuote);
                     this.m_bRefreshQuoteWhenSwitchView = true;
@@ -368,7 +368,7 @@ namespace WeltaRia
                     // dirty and the refresh flag set by the lines above.
                     lineitemMaster.Number = int.Parse((string)newData.NewData);
                     break;
-                case LineItemEditType.RejectedChanged:
+                case LineItemEditType.Rejected:
                     lineitemMaster.Rejected = (bool)newData.NewData;
                     this.QuoteSetDirty(true, m_oQuote);
                     break;

@@ -45,6 +45,33 @@ namespace WeltaRia
         public delegate void OnUpdateServiceOrderHandler();
         public delegate void OnAddCashDepositHandler(ref bool isValid);
 
+        // The events MasterControl subscribes to (their declarations are missing from the first commit; the pieces raise them).
+        public event OnLineItemAddedHandler LineItemAdded;
+        public event OnLineItemAddedValueAddHandler LineItemAddedValueAdd;
+        public event OnLineItemDeletedHandler LineItemDeleted;
+        public event OnLineItemEditedHandler LineItemEdited;
+        public event OnLineItemQtyChangedHandler LineItemQtyChanged;
+        public event OnUpdateAllLineItemsHandler UpdateAllLineItems;
+        public event OnUpdateLineItemMasterHandler2 UpdateLineItemMasters;
+        public event OnOrderTypeChanged OrderTypeChanged;
+        public event OnLaunchTrackingHandler LaunchTracking;
+        public event OnQuoteMarkupTypeEditedHandler QuoteMarkupTypeEdited;
+        public event OnVendorLineEditRequestHandler VendorLineEditRequest;
+        public event OnVendorNewLineRequestHandler VendorNewLineRequest;
+        public event OnVendorCopyLineRequestHandler VendorCopyLineRequest;
+        public event VendorQuotePricingPreferencesChangedRequest OnVendorQuotePricingPreferencesChangedRequest;
+        public event LineItemMasterContainer.VendorPricingGlobalChangesRequest OnVendorPricingGlobalChangesRequest;
+        public event SetFocusToThisProcess OnSetFocusToThisProcess;
+        public event OnUpdateServiceOrderHandler UpdateServiceOrder;
+        public event OnGetParentQuoteHandler GetParentQuote;
+        public event EventHandler<SaveQuoteEventArgs> SaveQuote;
+        public event OnAddCashDepositHandler CashDeposit;
+        public event LineItemCancelledStatusChange ChangeLineItemCancelledStatus;
+        public event OnOpenAssessmentForm OpenAssessmentForm;
+        public event OnOpenMyBuildForm OpenMyBuildForm;
+        public event OnQuoteSetDirtyHandler QuoteSetDirty;
+        public DisplayReturnFormCallbackDelegate DisplayReturnFormCallback;
+
         #region Performance Data Methods
 
         /// <summary>
@@ -78,7 +105,7 @@ namespace WeltaRia
             }
 
             PreferenceTotalsInfo oLIPTI = new PreferenceTotalsInfo();
-            oLIPTI.Preference = PreferenceTypes.LineItemLevel;
+            oLIPTI.Preference = ZALDETIA.CommonLibrary.PerformanceData.PreferenceTypes.Product;
             oLIPTI.AvgPerLine = dLineItemPrefsAvgPerLine;
 
             // Every quote-level preference above zero adds one to this count, and the count is the
@@ -130,13 +157,13 @@ namespace WeltaRia
             }
 
             PreferenceTotalsInfo oQuotePrefsInfo = new PreferenceTotalsInfo();
-            oQuotePrefsInfo.Preference = ZALDETIA.CommonLibrary.PreferenceTypes.QuoteLevel;
+            oQuotePrefsInfo.Preference = ZALDETIA.CommonLibrary.PerformanceData.PreferenceTypes.Pricing;
             // This entry carries the count of quote-level preferences in use, not a per-line
             // average, even though it is stored in AvgPerLine.
             oQuotePrefsInfo.AvgPerLine = nNumberOfQuotePrefsBeingUsed;
 
             PreferenceTotalsInfo oPricingProfilePrefsInfo = new PreferenceTotalsInfo();
-            oPricingProfilePrefsInfo.Preference = PreferenceTypes.PricingProfile;
+            oPricingProfilePrefsInfo.Preference = ZALDETIA.CommonLibrary.PerformanceData.PreferenceTypes.PricingProfile;
             oPricingProfilePrefsInfo.AvgPerLine = 0;
 
             // The pricing profile counts as used, with a value of 1, only when it has preference
@@ -705,7 +732,7 @@ namespace WeltaRia
             // When offline only a message is shown.
             if (AppObject.NetworkIsAvailable)
             {
-                Favorite favorite = new Favorite(AppObject.User.UserID, m_oQuote.ClientID, AppObject.DataAccess.GetClientName(m_oQuote.ClientID), LIM);
+                Favorite favorite = new Favorite { UserID = AppObject.User.UserID, ClientID = m_oQuote.ClientID, ClientName = AppObject.DataAccess.GetClientName(m_oQuote.ClientID), LineItemMaster = LIM };
 
                 using (FavoritesWindows frmFavorite = new FavoritesWindows(AppObject, m_oProgrammingPoints, this.ParentForm))
                 {

@@ -1163,10 +1163,6 @@ namespace WeltaRia
 				return;
 			}
 
-            // The dealer is looked up before the line loop because the grouped pricing manager is
-            // built with it. A null result is retried below before group data is filled.
-            ClsLineItemState.IDealer tDealer = m_oAppObject.DataAccess.GetClsLineItemStateDealer(m_oQuote.DealerID);
-
             // Field locking, the exemption number and the tax code are refreshed here only when PO
             // functionality is on. Otherwise LoadControls alone sets them.
             if (m_oAppObject.AppConfig.EnablePOFunctionality)
@@ -1284,15 +1280,13 @@ namespace WeltaRia
 			double dFreightPctPerLineItem = 0;
 			double dLaborChargePerLineItem = 0;
 			double dLaborPctPerLineItem = 0;
-            GroupedPricingManager gpm = new GroupedPricingManager(tDealer);
 			foreach (clsLineItemMaster lineItemMaster in m_oQuote.LineItemMasters)
 			{
 				foreach (clsLineItem lineItem in lineItemMaster.LineItems)
 				{
-                    clsPricing pricing;
-                    pricing = Pricing.GetExtPricingForNetTarget(lineItem, m_oQuote.QuoteType == QuoteTypes.TwoStep,
-														ref dTotalListPrice, ref dTotalDiscountableAmount,
-														ref dNetBeforePaymentDiscount, ref dTotalLeftOverAmount);
+                    Pricing.GetExtPricingForNetTarget(lineItem, m_oQuote.QuoteType == QuoteTypes.TwoStep,
+														ref dTotalListPrice, ref dNetBeforePaymentDiscount,
+														ref dTotalDiscountableAmount, ref dTotalLeftOverAmount);
                     if (m_oQuote.QuoteType != QuoteTypes.TwoStep)
                     {
                         dFreightChargePerLineItem = lineItem.FreightCharge;
@@ -1304,13 +1298,6 @@ namespace WeltaRia
                     }
 				}
             }
-
-			if (tDealer == null)
-            {
-				tDealer = m_oAppObject.DataAccess.GetClsLineItemStateDealer(m_oQuote.DealerID);
-			}
-			gpm.DealerObj = tDealer;
-			gpm.FillInGroupDataForQuoteLoad(m_oQuote);
 
 			if (eType == BillingTabCalculationTypeEnum.General)
 			{

@@ -959,6 +959,11 @@ namespace ZALDETIA.User
             set { m_oDataCachOptions = new DataCacheOptions(value); }
         }
         /// <summary>
+        /// The user's product knowledge (PK) key; 0 when none is set (214 formNewClient asks before saving a new client then).
+        /// </summary>
+        public int PKUserKey { get; set; }
+
+        /// <summary>
         /// default the parent branch field
         /// </summary>
         public int ParentBranchDefault

@@ -295,6 +295,90 @@ namespace ZALDETIA.LocalDataAccess
             }
         }
 
+        /// <summary>
+        /// The touch quote for Windows projects of the user held here (Quotes rows of TabletQuoteType SiteMeasurement,
+        /// as the touch quote saves a new project; deleted ones left out), for its project list: the appointment is the
+        /// site measurement date, the customer and address the job's.
+        /// </summary>
+        public List<ZALDETIA.CommonLibrary.Quotation.WBCProjectForTQForWindows> LoadProjectsForTQ4Win(Guid UserID)
+        {
+            List<ZALDETIA.CommonLibrary.Quotation.WBCProjectForTQForWindows> list = new List<ZALDETIA.CommonLibrary.Quotation.WBCProjectForTQForWindows>();
+            string sql = "SELECT QuoteID, SiteMeasurementDate, JobName, JobName2, JobAddress, JobAddress2, JobCity, JobState, JobZip, QuoteName, "
+                + "WBCCategories, IntegrationID, FollowUpDate, JobBusinessPhone, JobBusinessPhone2, JobMobilePhone, JobMobilePhone2, JobPhone "
+                + "FROM Quotes WHERE UserID = @UserID AND TabletQuoteType = @TabletQuoteType AND (Status IS NULL OR Status <> @Deleted)";
+            lock (this.m_oLockObject)
+            {
+                using (DbConnection cnn = GetDBConnection())
+                using (DbCommand cmd = DBFactory.GetCommand(this.m_eCenterpointDBType, sql, cnn))
+                {
+                    cmd.Parameters.Add(DBFactory.GetParameter(this.m_eCenterpointDBType, "@UserID", UserID));
+                    cmd.Parameters.Add(DBFactory.GetParameter(this.m_eCenterpointDBType, "@TabletQuoteType", (int)TabletQuoteType.SiteMeasurement));
+                    cmd.Parameters.Add(DBFactory.GetParameter(this.m_eCenterpointDBType, "@Deleted", (int)ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Deleted));
+                    using (DbDataReader reader = cmd.ExecuteReader())
+                    {
+                        while (reader.Read())
+                        {
+                            ZALDETIA.CommonLibrary.Quotation.WBCProjectForTQForWindows project = new ZALDETIA.CommonLibrary.Quotation.WBCProjectForTQForWindows();
+                            project.ProjectID = (Guid)reader[0];
+                            project.AppointmentTime = reader[1] == DBNull.Value ? (DateTime?)null : Convert.ToDateTime(reader[1]);
+                            project.CustomerName1 = TextOrEmpty(reader[2]);
+                            project.CustomerName2 = TextOrEmpty(reader[3]);
+                            project.Address1 = TextOrEmpty(reader[4]);
+                            project.Address2 = TextOrEmpty(reader[5]);
+                            project.City = TextOrEmpty(reader[6]);
+                            project.State = TextOrEmpty(reader[7]);
+                            project.Zip = TextOrEmpty(reader[8]);
+                            project.ProjectName = TextOrEmpty(reader[9]);
+                            project.ProductCategories = reader[10] == DBNull.Value ? WBCProductCategoryFlags.NotSpecified : (WBCProductCategoryFlags)Convert.ToInt32(reader[10]);
+                            project.IntegrationID = reader[11] == DBNull.Value ? null : reader[11].ToString();
+                            project.FollowUpDate = reader[12] == DBNull.Value ? (DateTime?)null : Convert.ToDateTime(reader[12]);
+                            project.WorkPhone1 = TextOrEmpty(reader[13]);
+                            project.WorkPhone2 = TextOrEmpty(reader[14]);
+                            project.MobilePhone1 = TextOrEmpty(reader[15]);
+                            project.MobilePhone2 = TextOrEmpty(reader[16]);
+                            project.HomePhone = TextOrEmpty(reader[17]);
+                            list.Add(project);
+                        }
+                    }
+                }
+            }
+            return list;
+        }
+
+        /// <summary>
+        /// The touch quote for Windows projects and quotes of the user held here (TabletQuoteType SiteMeasurement or
+        /// Assessment) with the time of their last server update (DateTime.MinValue when never updated from the
+        /// server): what the client tells the server it has, so that only new or changed quotes come back.
+        /// </summary>
+        public List<Tuple<Guid, DateTime>> GetTQ4WinProjectsAndQuotesToDownload(Guid UserID)
+        {
+            List<Tuple<Guid, DateTime>> list = new List<Tuple<Guid, DateTime>>();
+            string sql = "SELECT QuoteID, LastServerUpdate FROM Quotes WHERE UserID = @UserID AND TabletQuoteType IN (@Project, @Quote)";
+            lock (this.m_oLockObject)
+            {
+                using (DbConnection cnn = GetDBConnection())
+                using (DbCommand cmd = DBFactory.GetCommand(this.m_eCenterpointDBType, sql, cnn))
+                {
+                    cmd.Parameters.Add(DBFactory.GetParameter(this.m_eCenterpointDBType, "@UserID", UserID));
+                    cmd.Parameters.Add(DBFactory.GetParameter(this.m_eCenterpointDBType, "@Project", (int)TabletQuoteType.SiteMeasurement));
+                    cmd.Parameters.Add(DBFactory.GetParameter(this.m_eCenterpointDBType, "@Quote", (int)TabletQuoteType.Assessment));
+                    using (DbDataReader reader = cmd.ExecuteReader())
+                    {
+                        while (reader.Read())
+                        {
+                            list.Add(new Tuple<Guid, DateTime>((Guid)reader[0], reader[1] == DBNull.Value ? DateTime.MinValue : Convert.ToDateTime(reader[1])));
+                        }
+                    }
+                }
+            }
+            return list;
+        }
+
+        private static string TextOrEmpty(object value)
+        {
+            return value == DBNull.Value ? string.Empty : value.ToString();
+        }
+
         #endregion
     }
 }

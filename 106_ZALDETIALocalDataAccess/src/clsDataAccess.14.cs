@@ -645,6 +645,26 @@ namespace ZALDETIA.LocalDataAccess
             }
         }
 
+        /// <summary>
+        /// The PK type of a configurator's version by its number (Versions.PKType; version numbers are unique per
+        /// configurator only); UnSupported when the version is not here or has none, as on the server.
+        /// </summary>
+        public PKTypes GetPKType(int PKVersion, Guid ConfiguratorID)
+        {
+            lock (this.m_oLockObject)
+            {
+                using (DbConnection oDBConn = this.GetDBConnection())
+                {
+                    DbCommand oCmd = DBFactory.GetCommand(this.m_eCenterpointDBType, "SELECT PKType FROM Versions WHERE PKVersion = @PKVersion AND ConfiguratorID = @ConfiguratorID", oDBConn);
+                    oCmd.CommandType = CommandType.Text;
+                    oCmd.Parameters.Add(DBFactory.GetParameter(this.m_eCenterpointDBType, "@PKVersion", PKVersion));
+                    oCmd.Parameters.Add(DBFactory.GetParameter(this.m_eCenterpointDBType, "@ConfiguratorID", ConfiguratorID));
+                    object pkType = oCmd.ExecuteScalar();
+                    return (pkType == null || pkType == DBNull.Value) ? PKTypes.UnSupported : (PKTypes)Convert.ToInt32(pkType);
+                }
+            }
+        }
+
         public ConfiguratorStruct GetPKManagementInfo(Guid VersionID)
         {
             lock (this.m_oLockObject)

@@ -7,14 +7,27 @@ using WeltaRia.WebCommon;
 
 namespace ZALDETIA.CommonLibrary
 {
-    public class DiscountEffectiveDate : WELLERIABinarySerialization
+    public class DiscountEffectiveDate : WELLERIABinarySerialization, System.ComponentModel.INotifyPropertyChanged
     {
         private const short m_iBinarySerializeVersion = 1;
+        private float m_fPercent;
+        private DateTime m_dtStartDate, m_dtEndDate;
+        private bool m_bIsSelected;
+
+        /// <summary>Raised when the percent, a date or the selection changes (214's discount editor marks itself dirty).</summary>
+        public event System.ComponentModel.PropertyChangedEventHandler PropertyChanged;
+
+        private void OnPropertyChanged(string name)
+        {
+            PropertyChanged?.Invoke(this, new System.ComponentModel.PropertyChangedEventArgs(name));
+        }
 
         public Guid DiscountID { get; set; }
-        public float Percent { get; set; }
-        public DateTime StartDate { get; set; }
-        public DateTime EndDate { get; set; }
+        public float Percent { get { return m_fPercent; } set { m_fPercent = value; OnPropertyChanged("Percent"); } }
+        public DateTime StartDate { get { return m_dtStartDate; } set { m_dtStartDate = value; OnPropertyChanged("StartDate"); } }
+        public DateTime EndDate { get { return m_dtEndDate; } set { m_dtEndDate = value; OnPropertyChanged("EndDate"); } }
+        /// <summary>Whether the period is checked in an editor's list; not stored.</summary>
+        public bool IsSelected { get { return m_bIsSelected; } set { m_bIsSelected = value; OnPropertyChanged("IsSelected"); } }
         public DateTime LastUpdated { get; set; }
         /// <summary>The preset the period's percent comes from (Guid.Empty, or the attached PresetDiscount's, when none is named).</summary>
         public Guid PresetDiscountID { get; set; }

@@ -155,7 +155,8 @@ namespace ZALDETIA.CommonLibrary
         Certify = 1,
         Order = 2,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        OrderOutside = 0x4, Proceed = 0x8, ProceedAny = Certify | Order | OrderOutside | Proceed
+        OrderOutside = 0x4, Proceed = 0x8, OrderPending = 0x10, PerformPK = 0x20,
+        ProceedAny = Certify | Order | OrderOutside | Proceed | OrderPending | PerformPK
     }
 
     public enum SpecialOrderBOMResetType
@@ -247,7 +248,9 @@ namespace ZALDETIA.CommonLibrary
         BlockingError,
         CertificationStop,
         OrderingStop,
-        Warnings
+        Warnings,
+        // appended for 078 MasterControlQoute (h078b)
+        Unknown = 75,
     }
 
     public enum TransactionStatuses
@@ -292,7 +295,9 @@ namespace ZALDETIA.CommonLibrary
         Desktop_Suite = 14, Desktop_Suite_Simplified, Desktop_Suite_Touchscreen,
         // Named by 009 (WeltaRia.ClientApplication).
         SiteMeasurement = 32,
-        Requote
+        Requote,
+        // appended for 078 MasterControlQoute (h078b)
+        SpecifierFirst = 34,
     }
 
     /// <summary>
@@ -381,7 +386,9 @@ namespace ZALDETIA.CommonLibrary
         // Named by 009 (Form1).
         SalesPerson = 21, Service,
         // Named by 078 (new quote: service orders).
-        Retail = 23
+        Retail = 23,
+        // appended for 078 MasterControlQoute (h078b)
+        ZALDETIAUser = 24,
     }
 
     public enum UserInfoTabEnum
@@ -447,7 +454,9 @@ namespace ZALDETIA.CommonLibrary
         GlobalChangesWorkflow = GlobalChange,
         ConfiguratorUIChangeWorkflow = 64,
         // Named by 009 (WeltaRia.ClientApplication).
-        Assessments = 128, LineItem = 256
+        Assessments = 128, LineItem = 256,
+        // appended for 078 MasterControlQoute (h078b)
+        Quoting = 512,
     }
 
     public enum WPFTextAlignment

@@ -3,5 +3,9 @@ namespace ZALDETIA.CommonLibrary
 {
     public enum FaxEmailMethods
     {
+        // Named by 104 (frmSendETA) and 214 (formNewClient, a client's invoice method); numbered as POFaxEmailMethods.
+        Fax = 0,
+        Email = 1,
+        EDIInvoice = 4
     }
 }

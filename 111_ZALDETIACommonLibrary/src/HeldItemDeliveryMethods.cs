@@ -8,6 +8,8 @@ namespace ZALDETIA.CommonLibrary
         QuotePrint = 2,
         Sketch = 3,
         // Named by 123 (BaseQuoteHeader).
-        NotSet = None, Ship = 4
+        NotSet = None, Ship = 4,
+        // Named by 214 (formNewClient, with the resource schedule module).
+        ShipDirectlyToEndUser = 5
     }
 }

@@ -296,7 +296,9 @@ namespace ZALDETIA.CommonLibrary
 		// Named by 009 (Form1).
 		WorkFlow = Workflow, ResourceScheduling = 16, Workflow,
 		// Named by 194 (ResourceScheduling): licence keys, so new values.
-		ImagingXP = 18, ParadigmCalendars = 19
+		ImagingXP = 18, ParadigmCalendars = 19,
+		// Named by 029 (copying installation charges): a licence key, so a new value.
+		Contracts = 20
 	}
 
 	public enum LimitedActionsStatusLevel
@@ -337,7 +339,14 @@ namespace ZALDETIA.CommonLibrary
 		PricingPreferenceChange = ChangePricingPreferences,
 		QuoteHeaderFieldChanged = QuoteHeaderFieldChange,
 		// Named by 009 (Form1).
-		AddLineItem = NewLine, Copy = CopyLine, Delete = DeleteLine, ModifyLineItem = EditLine, Configure = 12, DeleteMove, GlobalChange, LineMasterLabourChange, ProductConfigurator
+		AddLineItem = NewLine, Copy = CopyLine, Delete = DeleteLine, ModifyLineItem = EditLine, Configure = 12, DeleteMove, GlobalChange, LineMasterLabourChange, ProductConfigurator,
+		// appended for 078 MasterControlQoute (h078b)
+		Edit = EditLine,
+		EditCustomPrice = EditCustomerCustomPricing,
+		ChangeLevel = 17,
+		EditQuoteHeader = 18,
+		RefreshLineItemMasters = 19,
+		VendorLineQuantityChange = 20,
 	}
 
 	public enum LineItemControlDictionaryTypes
@@ -413,7 +422,9 @@ namespace ZALDETIA.CommonLibrary
 		PKNumber,
 		// Named by 232: the splitter column kind (its own value: the header's column list holds each value once), and no column.
 		SplitterWidth,
-		None
+		None,
+		// appended for 078 MasterControlQoute (h078b)
+		UDF1 = 51,
 	}
 
 	public enum LineItemDisplayGridTypes
@@ -538,7 +549,10 @@ namespace ZALDETIA.CommonLibrary
 	{
 		NoChange,
 		Yes,
-		No
+		No,
+		// appended for 078 MasterControlQoute (h078b)
+		LockPrices = Yes,
+		UnlockPrices = No,
 	}
 
 	public enum Lockup
@@ -627,7 +641,10 @@ namespace ZALDETIA.CommonLibrary
 	    // Members the business logic names (appended).
 	    DecimalFeet = 108,
 	    DecimalInches = 109,
-	    FractionalInches = 110
+	    FractionalInches = 110,
+	    // appended for 078 MasterControlQoute (h078b)
+	    English = Imperial,
+	    Inches = ImperialInches,
 	}
 
 	public enum MeasurementTypesFractionTolerance
@@ -1533,7 +1550,9 @@ namespace ZALDETIA.CommonLibrary
 		// 233's name for the reason code override (the discount of the chosen reason code).
 		Code = ReasonCode,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
-		Replace = 7
+		Replace = 7,
+		// appended for 078 MasterControlQoute (h078b)
+		Customer = 8,
 	}
 
 	public enum PricingDisplayLocations
@@ -1807,7 +1826,9 @@ namespace ZALDETIA.CommonLibrary
 		// Named by 009 (Form1).
 		HeaderTaxes = 6,
 		// Named by 078 (MasterControl: a change in the header's tabs, the dealer field).
-		HeaderTabControl = 7, Dealer = 8
+		HeaderTabControl = 7, Dealer = 8,
+		// appended for 078 MasterControlQoute (h078b)
+		QuoteName = 9,
 	}
 
 	public enum QuoteNoteControlLocation

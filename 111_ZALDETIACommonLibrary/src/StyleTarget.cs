@@ -65,6 +65,8 @@ namespace ZALDETIA.CommonLibrary
         TextBoxStyle = 50,
         UserControlStyle = 51,
         // Named by 009 (WeltaRia.ClientApplication).
-        BackgroundImage = 104, BackgroundPattern = 105, Container = 106, EZGlyphButton = 107, Field = 108, LargeModal = 109, MenuTileButton = 110, Panel = 111, RowBar = 112, TouchQuote = 113, TouchQuoteDateFieldTextBlock = 114, TouchQuoteFieldTextBlock = 115, TouchQuoteForWindowsOSQuoteTileContextMenu = 116, TouchQuoteImage = 117, TouchQuoteTextBox = 118, User_Control = UserControl, ucQuoteList = 119, ucTouchQuoteForWindowsOSQuoteReference = 120
+        BackgroundImage = 104, BackgroundPattern = 105, Container = 106, EZGlyphButton = 107, Field = 108, LargeModal = 109, MenuTileButton = 110, Panel = 111, RowBar = 112, TouchQuote = 113, TouchQuoteDateFieldTextBlock = 114, TouchQuoteFieldTextBlock = 115, TouchQuoteForWindowsOSQuoteTileContextMenu = 116, TouchQuoteImage = 117, TouchQuoteTextBox = 118, User_Control = UserControl, ucQuoteList = 119, ucTouchQuoteForWindowsOSQuoteReference = 120,
+        // Named by 029 (ucLineItemNotes: the note buttons' styles).
+        Background = 121
     }
 }

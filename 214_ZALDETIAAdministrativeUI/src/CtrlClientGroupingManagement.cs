@@ -200,7 +200,7 @@ namespace ZALDETIA.AdministrativeUI
                 {
                     // The three counters are filled by ref and passed to the history form.
                     if (m_oAppObject.RemoteDataAccessSQL.UserHasNewRecordsToView(m_oAppObject.User.UserID,
-                                ref iLastChngRecordViewed, ref iTotalNumberOfChanges, ref iLatestChange))
+                                out iLastChngRecordViewed, out iTotalNumberOfChanges, out iLatestChange))
                     {
                         string messageBoxText = string.Format(AdministrativeUIresources.Strings.ClientGroupingChangeMessageBoxText, m_oAppObject.AppConfig.SystemNameClientPlural.ToLower());
                         string caption = AdministrativeUIresources.Strings.ClientGroupingChangeMessageBoxCaption;
@@ -547,7 +547,7 @@ namespace ZALDETIA.AdministrativeUI
             }
             catch (Exception error)
             {
-                using (ErrorHandler errorHandler = new ErrorHandler(Icon, error))
+                using (ErrorHandler errorHandler = new ErrorHandler(error))
                 {
                     errorHandler.ShowDialog(this);
                 }
@@ -893,7 +893,7 @@ namespace ZALDETIA.AdministrativeUI
             }
             catch (Exception error)
             {
-                using (ErrorHandler errorHandler = new ErrorHandler(Icon, error))
+                using (ErrorHandler errorHandler = new ErrorHandler(error))
                 {
                     errorHandler.ShowDialog(this);
                 }
@@ -1084,7 +1084,7 @@ namespace ZALDETIA.AdministrativeUI
             }
             catch (Exception error)
             {
-                using (ErrorHandler errorHandler = new ErrorHandler(Icon, error))
+                using (ErrorHandler errorHandler = new ErrorHandler(error))
                 {
                     errorHandler.ShowDialog(this);
                 }
@@ -1201,7 +1201,7 @@ namespace ZALDETIA.AdministrativeUI
         private void toolStripButtonViewChngHistory_Click(object sender, EventArgs e)
         {
             m_oAppObject.RemoteDataAccessSQL.UserHasNewRecordsToView(m_oAppObject.User.UserID,
-                                ref iLastChngRecordViewed, ref iTotalNumberOfChanges, ref iLatestChange);
+                                out iLastChngRecordViewed, out iTotalNumberOfChanges, out iLatestChange);
 
             FormClientGroupingHistory oFormClientGroupHistory = new FormClientGroupingHistory(Icon, m_oAppObject, iLastChngRecordViewed,
                                                                 iTotalNumberOfChanges, iLatestChange);

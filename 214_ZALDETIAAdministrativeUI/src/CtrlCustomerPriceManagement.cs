@@ -194,7 +194,7 @@ namespace ZALDETIA.AdministrativeUI
                 var oEditedCustomerPriceItem = (CustomerPriceItem) iGridItems.SelectedRows[0].Tag;
                 // The form receives the item by ref, so the discount codes are deep-copied first.
                 // If the dialog is cancelled, the else branch puts this copy back.
-                oClonedDiscountCodes = (from DiscountCode item in oEditedCustomerPriceItem.DiscountCodes select item).ToList().DeepCopy();
+                oClonedDiscountCodes = CollectionHelper.DeepCopy((from DiscountCode item in oEditedCustomerPriceItem.DiscountCodes select item).ToList());
                 FormCustomerPriceItemEdit form = new FormCustomerPriceItemEdit(ref oEditedCustomerPriceItem, m_oRemoteDataAccessSQL, m_lBrands, m_oConfig);
                 if (form.ShowDialog() == DialogResult.OK)
                 {

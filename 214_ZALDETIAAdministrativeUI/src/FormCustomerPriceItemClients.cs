@@ -179,10 +179,7 @@ namespace ZALDETIA.AdministrativeUI
 			var clients = new List<Clients>();
 			var clientsDictionary = new Dictionary<System.Guid, Clients>();
 
-			using (var dsClients = this.m_oRemoteDataAccessSQL.GetAllClients(
-				providedSecurityIsOk: true,
-				filter: ClientFilter.NoFilter,
-				getAllClientsRegardlessOfSecurityGroup: false))
+			using (var dsClients = this.m_oRemoteDataAccessSQL.GetAllClients(true, ClientFilter.NoFilter))
 			{
 				clients = new List<Clients>(dsClients.Tables[0].Rows.Count);
 				clientsDictionary = new Dictionary<System.Guid, Clients>(dsClients.Tables[0].Rows.Count);
@@ -215,11 +212,7 @@ namespace ZALDETIA.AdministrativeUI
 			}
 
 			// Get the groups and puts them into a Dictionary with the keys ID
-			ClientGroupingForAdminList clientGroupings = (ClientGroupingForAdminList)this.m_oRemoteDataAccessSQL.GetAllClientGroupings(
-				showInactive: false,
-				adminOnly: true,
-				showParentsOnly: true,
-				hierarchyID);
+			ClientGroupingForAdminList clientGroupings = (ClientGroupingForAdminList)this.m_oRemoteDataAccessSQL.GetAllClientGroupings(false, true, true, hierarchyID);
 
 			var groupsDictionary = new Dictionary<Guid, ClientGroupingForAdmin>(clientGroupings.Count);
 			var parentGroups = new ClientGroupingForAdminList();
@@ -246,11 +239,7 @@ namespace ZALDETIA.AdministrativeUI
 					clients: clientsDictionary);
 			}
 
-			var customGroupings = this.m_oRemoteDataAccessSQL.GetAllClientGroupings(
-			showInactive: false,
-			adminOnly: true,
-			showParentsOnly: true,
-			hierarchyID: -1);
+			var customGroupings = this.m_oRemoteDataAccessSQL.GetAllClientGroupings(false, true, true, -1);
 
 			// Clear all groups that don't relate to the selected hierarchy
 			for (int i = customGroupings.Count - 1; i >= 0; i--)

@@ -910,7 +910,7 @@ namespace ZALDETIA.AdministrativeUI
 
             if(bChanges)
             {
-                m_oAppObject.RemoteDataAccessSQL.SaveClientGroupingChangeLog(clientGroupingChangeLog);
+                m_oAppObject.RemoteDataAccessSQL.SaveClientGroupingChangeLog(clientGroupingChangeLog, ChangeActionBy.None);
             }
         }
 

@@ -33,7 +33,7 @@ namespace ZALDETIA.AdministrativeUI
 				m_RDA.SaveClientToPayTerms(m_gClientID, list);
 				m_RDA.SaveClientToSalesRep(m_gClientID, list);
 				m_RDA.DeleteClientNotes(m_gClientID);
-				ClassLibrary.CreateDataAccess(m_ConfigObject, m_User).SetReportsForClient(m_gClientID, new ParadigmPlus.WebCommon.ReportList());
+				ClassLibrary.CreateDataAccess(m_ConfigObject, m_User).SetReportsForClient(m_gClientID, new WeltaRia.WebCommon.ReportList());
 
 				foreach (ListViewItem item in listDiscounts.Items) {
 					ClientDiscountInfo discount = (ClientDiscountInfo)item.Tag;
@@ -69,7 +69,7 @@ namespace ZALDETIA.AdministrativeUI
 		{
 
 			// if NEW client (id empty) and PK user key invalid, confirm save
-			if ((this.m_User.PKUserKey == 0) && (m_ClientID == Guid.Empty))
+			if ((this.m_User.PKUserKey == 0) && (m_gClientID == Guid.Empty))
 			{
 				// PKUserKey of 0 on a new client needs the user to confirm; answering No stops
 				// before any validation runs.
@@ -99,7 +99,7 @@ namespace ZALDETIA.AdministrativeUI
 						// The overload that takes a pricing profile is used when the preferences
 						// control is in pricing-profile mode; oPricingProfile is filled but not
 						// read again in this method.
-						updated = ctlPreferences.GetUpdatedPreferences(ref preferences, ref strMessage, ref oPricingProfile);
+						updated = ctlPreferences.GetUpdatedPreferences(ref preferences, ref strMessage, out oPricingProfile);
 					}
 					else
 					{
@@ -301,11 +301,11 @@ namespace ZALDETIA.AdministrativeUI
 
 				if (radioMarkup.Checked)
 				{
-					clientData.MarkupType = ZALDETIA.CommonLibrary.Quotation.MarkupTypes.Markup;
+					clientData.MarkupType = (int)ZALDETIA.CommonLibrary.Quotation.MarkupTypes.Markup;
 				}
 				else
 				{
-					clientData.MarkupType = ZALDETIA.CommonLibrary.Quotation.MarkupTypes.Discount;
+					clientData.MarkupType = (int)ZALDETIA.CommonLibrary.Quotation.MarkupTypes.Discount;
 				}
 
 				if (m_gDefaultShipAddress != Guid.Empty)
@@ -460,7 +460,7 @@ namespace ZALDETIA.AdministrativeUI
 
 				// The EDI fields are kept only for the EDI invoice method and are nulled
 				// otherwise. An empty path is left unset and is not stored as an empty string.
-				if (cbbInvoiceMethod.SelectedItem != null && (FaxEmailMethods)(cbbInvoiceMethod.SelectedItem) == ZALDETIA.CommonLibrary.FaxEmailMethods.EDI)
+				if (cbbInvoiceMethod.SelectedItem != null && (FaxEmailMethods)(cbbInvoiceMethod.SelectedItem) == ZALDETIA.CommonLibrary.FaxEmailMethods.EDIInvoice)
 				{
 					clientData.InvoiceEDIAssembly = this.txtInvoiceEDIAssembly.Text.Trim();
 					clientData.InvoiceEDIClass = this.txtInvoiceEDIClass.Text.Trim();

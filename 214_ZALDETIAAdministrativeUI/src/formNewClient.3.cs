@@ -210,9 +210,9 @@ namespace ZALDETIA.AdministrativeUI
 					int x = 0;
 					// If this client has no value for the sales rep but its 'Parent' client does have one,
 					// that means that nothing was selected for Sales Rep in the CompanyInfo form.
-					if ((cd.SalesRepID == new Guid()) && (m_oAppObject.ClientInfo.SalesRepID != new Guid()))
+					if ((cd.SalesRepID == new Guid()) && (m_CurrentEditClient.SalesRepID != new Guid()))
 					{
-						x = listCompanies.Items.Add(new ChildCompanyData(cd, m_oAppObject.ClientInfo.SalesRepID));
+						x = listCompanies.Items.Add(new ChildCompanyData(cd, m_CurrentEditClient.SalesRepID));
 					}
 					else
 					{
@@ -286,7 +286,7 @@ namespace ZALDETIA.AdministrativeUI
 
 						foreach (Control c in customTab.Controls)
 						{
-							if (c is IView)
+							if (c is ZALDETIA.CustomUIFramework.Views.IView)
 							{
 								c.Dock = DockStyle.Fill;
 							}
@@ -422,8 +422,8 @@ namespace ZALDETIA.AdministrativeUI
 
 		private void LoadClientPreferences(QuotingPreferences oPreferences, ClientData Client)
 		{
-			ConfiguratorStruct oConfigurator = m_oAppObject.LocalDataAccess.GetNewestVersion(
-				m_oAppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.Quoting));
+			ZALDETIA.CommonLibrary.ConfiguratorStruct oConfigurator = m_oAppObject.LocalDataAccess.GetNewestVersion(
+				m_oAppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor));
 
 			Guid quoteID = Client == null ? Guid.Empty : Client.ClientID;
 			bool useCustomerListPriceCodes = Client != null && Client.UseCustomerListPriceCodes;
@@ -667,7 +667,7 @@ namespace ZALDETIA.AdministrativeUI
 							return false;
 						}
 						break;
-					case FaxEmailMethods.FAX:
+					case FaxEmailMethods.Fax:
 						if (textBillingFax.Text.Trim() == String.Empty)
 						{
 							ZALDETIABox.Show(ResourceStrings.TheBillFaxCannotBeBlankWhenTheInvoiceMethodIsFax, ResourceStrings.InvalidData);
@@ -676,7 +676,7 @@ namespace ZALDETIA.AdministrativeUI
 							return false;
 						}
 						break;
-					case FaxEmailMethods.EMAIL:
+					case FaxEmailMethods.Email:
 						if (txtEmail.Text.Trim() == String.Empty)
 						{
 							ZALDETIABox.Show(ResourceStrings.TheBillEmailCannotBeBlankWhenTheInvoiceMethodIsEmail, ResourceStrings.InvalidData);

@@ -376,6 +376,16 @@ namespace ZALDETIA.AdministrativeUI
             newDialog = null;
         }
 
+        // Runs on a pool thread: asks the server for existing clients that match m_CurrentEditClient, then closes
+        // the waiting dialog passed as state.
+        private void CheckForDuplicateClientThreaded(object o)
+        {
+            ZALDETIAThreadBox5 threadedDialog = (ZALDETIAThreadBox5)o;
+            RunDelegateOnThreadedUI(threadedDialog, new ZALDETIAThreadBox4.NoParameterDelegate(threadedDialog.InitializeByDelegateOnly), null);
+            this.m_oDuplicateClients = m_RDA.CheckForDuplicateClients(m_CurrentEditClient);
+            RunDelegateOnThreadedUI(threadedDialog, new ZALDETIAThreadBox4.NoParameterDelegate(threadedDialog.TerminateByDelegateOnly), null);
+        }
+
         private void RunDelegateOnThreadedUI(ZALDETIAThreadBox5 threadedDialog, Delegate inputDelegate, object[] options)
         {
             // The delegate runs on the dialog's thread and Invoke waits for it to finish. It is
@@ -410,7 +420,7 @@ namespace ZALDETIA.AdministrativeUI
 
             foreach (XmlNode child in docSettings.DocumentElement)
             {
-                SecurityAttribute oAttribute = new SecurityAttribute();
+                ZALDETIA.User.SecurityAttribute oAttribute = new ZALDETIA.User.SecurityAttribute(child.Name, 0);
                 oAttribute.Name = child.Name;
                 switch (child.Name)
                 {
@@ -435,7 +445,7 @@ namespace ZALDETIA.AdministrativeUI
                             // a 16-bit number: "0" gives false and any other number gives true. An
                             // element with no attributes or a non-numeric value throws here, and
                             // the continue skips it, so it never reaches the returned list.
-                            oAttribute.Value = Convert.ToBoolean(Convert.ToInt16(child.Attributes[0].Value));
+                            oAttribute.Value = Convert.ToInt32(Convert.ToBoolean(Convert.ToInt16(child.Attributes[0].Value)));
                         }
                         catch
                         {
@@ -457,7 +467,7 @@ namespace ZALDETIA.AdministrativeUI
             writer.WriteStartElement("ZALDETIASecurity");
 
             //write all the attributes into the xml
-            foreach (SecurityAttribute oAttr in secList)
+            foreach (ZALDETIA.User.SecurityAttribute oAttr in secList)
             {
                 writer.WriteStartElement(oAttr.Name, null);
                 // Flags are written as "1" or "0", the form that ParseSecurityXML reads back.

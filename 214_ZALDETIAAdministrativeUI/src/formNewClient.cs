@@ -72,7 +72,7 @@ namespace ZALDETIA.AdministrativeUI
         /// Read once when the form is created from the shared configuration object. Changes made to
         /// the configuration later are not picked up by this field.
         /// </summary>
-        private ApplicationConfiguration.clsApplicationConfiguration m_ConfigObject = ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration.ConfigurationObject;
+        private ApplicationConfiguration.clsApplicationConfiguration m_ConfigObject;
 
         private System.Windows.Forms.Button btn_Cancel;
         private System.Windows.Forms.Button btn_Submit;
@@ -336,8 +336,7 @@ namespace ZALDETIA.AdministrativeUI
         /// vendors tab. The value returned by GetValue must not be null, or ToLower throws while
         /// the form is still being constructed.
         /// </summary>
-        private bool m_bShowPKVendors = clsApplicationConfiguration.ConfigurationObject.PortalConfiguration.GetValue("ShowPKVendors").ToLower().Equals("yes") ||
-                                        clsApplicationConfiguration.ConfigurationObject.PortalConfiguration.GetValue("ShowPKVendors").ToLower().Equals("true");
+        private bool m_bShowPKVendors;
         private System.Windows.Forms.CheckBox chkAllowTwoStepCompanyDiscounts;
         private System.Windows.Forms.Button butTreeTagNameValues;
 

@@ -309,7 +309,7 @@ namespace ZALDETIA.AdministrativeUI
                 txtDefaultRetentionPct.Text = "0";
 
                 cmbDefaultDeliveryMethod.Items.Clear();
-                cmbDefaultDeliveryMethod.Items.Add(HeldItemDeliveryMethods.ShipToClient);
+                cmbDefaultDeliveryMethod.Items.Add(HeldItemDeliveryMethods.Ship);
                 // Direct delivery to the end user is offered only with the resource schedule
                 // module. Without it, an existing client whose stored method is
                 // ShipDirectlyToEndUser matches no item.
@@ -846,7 +846,7 @@ namespace ZALDETIA.AdministrativeUI
             DateTime dtLockTimestamp = DateTime.MinValue;
             // New clients skip locking. If another user holds the lock, Submit is disabled and the
             // form becomes read-only, while the message names the holder and the lock time.
-            if (!m_IsNewClient && !m_RDA.GetClientLock(Client.ClientID, m_User.UserID, ref sLockingUserName, ref dtLockTimestamp))
+            if (!m_IsNewClient && !m_RDA.GetClientLock(Client.ClientID, m_User.UserID, out sLockingUserName, out dtLockTimestamp))
             {
                 _lockObtained = false;
                 btn_Submit.Enabled = false;

@@ -13,6 +13,9 @@ namespace DorroTo.LineItemControl
         /// <summary>
         /// Error
         /// </summary>
-        Error
+        Error,
+        // appended for 078 MasterControlQoute (h078b)
+        Collapsed = 2,
+        Older = 3,
     }
 }

@@ -48,6 +48,10 @@ namespace DorroTo.LineItemControl
         /// <summary>
         /// SKU Identifier edited
         /// </summary>
-        SKUIdentifier
+        SKUIdentifier,
+        // appended for 078 MasterControlQoute (h078b)
+        ChildQuantityChanged = 9,
+        RoomChanged = 10,
+        SKUIdentityChanged = 11,
     }
 }

@@ -18,6 +18,7 @@ namespace DorroTo.LineItemControl
             {
                 return;
             }
+            m_bUseCustomerListPriceCodes = settings.UseCustomerListPriceCodes;
             settings.ManufacturerPriceVisible = !hideManufacturerPriceToolStripMenuItem.Checked;
             settings.DealerPriceVisible = !hideDealerPriceToolStripMenuItem.Checked;
             settings.CustomerPriceVisible = !hideCustomerPriceToolStripMenuItem.Checked;
@@ -40,6 +41,58 @@ namespace DorroTo.LineItemControl
             hideDealerPriceToolStripMenuItem.Checked = false;
             hideCustomerPriceToolStripMenuItem.Checked = false;
             hideListPriceToolStripMenuItem.Checked = false;
+        }
+
+        /// <summary>
+        /// Takes the quote, the user's rights and the view choices the quote control worked out: which totals and
+        /// custom price boxes show, whether the purchase view (and its PO line control) is there, and sets up the
+        /// pricing worksheet and the subtotal worker.
+        /// </summary>
+        public void Initialize(LineItemMasterContainerSettings settings)
+        {
+            m_oSettings = settings;
+            m_oQuote = settings.Quote;
+            m_oAppObject = settings.AppObject;
+            m_oProgrammingPoints = settings.ProgrammingPoints;
+
+            m_bShowCustomDealerPrice = settings.ShowCustomDealerPrice;
+            m_bShowCustomCustomerPrice = settings.ShowCustomCustomerPrice;
+            m_bShowCashDeposit = settings.ShowCashDeposit;
+            m_bShowHideTotalDlrPrice = settings.ShowDealerPrice;
+            m_bShowCalculateCost = settings.ShowCalculateCost;
+            m_bShowDealerCustomPricing = settings.ShowDealerCustomPricing;
+            m_bEditDealerCustomPricing = settings.EditDealerCustomPricing;
+            m_bTwoStepUser = settings.TwoStepUser;
+            m_bShowDealerCustomTax = settings.ShowDealerCustomTax;
+            m_bShowDealerCustomFreight = settings.ShowDealerCustomFreight;
+            m_bShowDealerCustomMisc = settings.ShowDealerCustomMisc;
+            m_bShowPricingTotalsOnLineItemsTab = settings.ShowPricingTotalsOnLineItemsTab;
+            m_bEnablePOFunctionality = settings.EnablePOFunctionality;
+            m_bQuoteViewAllowed = settings.QuoteViewAllowed;
+            m_bPOViewAllowed = settings.POViewAllowed;
+            m_bPOViewAllowedLimited = settings.POViewAllowedLimited;
+            m_bShowPOViewAdmin = settings.ShowPOViewAdmin;
+            m_bShowPOViewImmediate = settings.ShowPOViewImmediate;
+
+            InitializePictures();
+            UnwireBackgroundWorker();
+            SetupBackgroundWorker();
+            if (m_bEnablePOFunctionality)
+            {
+                LoadPOControl(settings.POControlAssemblyName, settings.POControlClassName, settings.POControlAssemblyPath);
+            }
+            ResizeTopControl();
+            ReSizeCustomDealer();
+            ResizeBottomControl();
+
+            pricingWorksheetControl.Initialize(m_oQuote, m_oAppObject, m_oProgrammingPoints, true, m_bTwoStepUser, m_bUseCustomerListPriceCodes);
+            ShowHidePricingSummaryFromSetting();
+        }
+
+        /// <summary>True while the purchase view (not the quote's lines) is shown.</summary>
+        public bool PurchaseViewVisible
+        {
+            get { return !QuoteView; }
         }
 
         /// <summary>The purchase order line control (created from the configured PO assembly); null when there is none.</summary>

@@ -118,6 +118,11 @@ namespace ZALDETIA.ApplicationPrefs
         public string OrderIntegrationExportPath { get; set; } = string.Empty;
         /// <summary>Whether logging off checks for updates.</summary>
         public bool CheckForUpdatesOnLogoff { get; set; }
+        /// <summary>The screen resolution the user's drawings are made for (-1: not set).</summary>
+        public int ResolutionWidth { get; set; } = -1;
+        public int ResolutionHeight { get; set; } = -1;
+        /// <summary>How the project tree orders the quotes (stored by its code; unknown codes read as alphabetical).</summary>
+        public ProjectTreeSortOrders ProjectTreeSortOrder { get; set; } = ProjectTreeSortOrders.OrderAlphabetically;
         /// <summary>The brands and sales territories the custom items tab shows (empty: all; [-1]: none checked).</summary>
         public System.Collections.Generic.List<int> CustomProcessWFQBrandIDs { get; } = new System.Collections.Generic.List<int>();
         public System.Collections.Generic.List<int> CustomProcessWFQSalesTerritories { get; } = new System.Collections.Generic.List<int>();
@@ -263,6 +268,9 @@ namespace ZALDETIA.ApplicationPrefs
             w.WriteElementString("AutoRunOrderIntegration", AutoRunOrderIntegration.ToString());
             w.WriteElementString("OrderIntegrationExportPath", OrderIntegrationExportPath ?? string.Empty);
             w.WriteElementString("CheckForUpdatesOnLogoff", CheckForUpdatesOnLogoff.ToString());
+            w.WriteElementString("ResolutionWidth", ResolutionWidth.ToString(System.Globalization.CultureInfo.InvariantCulture));
+            w.WriteElementString("ResolutionHeight", ResolutionHeight.ToString(System.Globalization.CultureInfo.InvariantCulture));
+            w.WriteElementString("ProjectTreeSortOrder", ProjectTreeSortOrder.Code.ToString(System.Globalization.CultureInfo.InvariantCulture));
             w.WriteElementString("CustomProcessWFQBrandIDs", string.Join(",", CustomProcessWFQBrandIDs));
             w.WriteElementString("CustomProcessWFQSalesTerritories", string.Join(",", CustomProcessWFQSalesTerritories));
             System.Drawing.Rectangle nq = RectFormNewQuote;
@@ -372,6 +380,9 @@ namespace ZALDETIA.ApplicationPrefs
                     case "AutoRunOrderIntegration": AutoRunOrderIntegration = bool.Parse(n.InnerText); break;
                     case "OrderIntegrationExportPath": OrderIntegrationExportPath = n.InnerText; break;
                     case "CheckForUpdatesOnLogoff": CheckForUpdatesOnLogoff = bool.Parse(n.InnerText); break;
+                    case "ResolutionWidth": ResolutionWidth = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
+                    case "ResolutionHeight": ResolutionHeight = int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
+                    case "ProjectTreeSortOrder": ProjectTreeSortOrder = ProjectTreeSortOrders.GetOrderFromCode(int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture)); break;
                     case "CustomProcessWFQBrandIDs": LoadIDs(CustomProcessWFQBrandIDs, n.InnerText); break;
                     case "CustomProcessWFQSalesTerritories": LoadIDs(CustomProcessWFQSalesTerritories, n.InnerText); break;
                     case "RectFormNewQuote":

@@ -5,8 +5,6 @@ using System.Linq;
 using System.Text;
 using ZALDETIA.CommonLibrary;
 using System.Xml;
-using ZALDETIA.CommonLibrary.Quotation.Attributes;
-using ZALDETIA.BOMUploader;
 using ZALDETIA.CommonLibrary.Quotation;
 
 namespace ZALDETIA.PKTesting

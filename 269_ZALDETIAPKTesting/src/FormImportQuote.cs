@@ -10,7 +10,6 @@ using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.AdvancedSearch;
 using ZALDETIA.CallOldParadigm;
-using ZALDETIA.CommonDialogs;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.AdvancedSearch;
 using ZALDETIA.CommonLibrary.Brands;

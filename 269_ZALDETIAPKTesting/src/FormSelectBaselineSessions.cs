@@ -2,7 +2,6 @@ namespace ZALDETIA.PKTesting
 {
     #region USING DIRECTIVES
     using ZALDETIA.CommonLibrary;
-    using ZALDETIA.CommonUI;
     using ZALDETIA.ApplicationObject;
     using System;
     using System.Collections.Generic;
@@ -10,7 +9,6 @@ namespace ZALDETIA.PKTesting
     using System.Text;
     using System.Windows.Forms;
     using TenTec.Windows.iGridLib;
-    using ZALDETIA.PKTesting.PKTestingResources;
     #endregion
     /// <summary>
     /// The form allows the users to select which test sessions are used as baselines

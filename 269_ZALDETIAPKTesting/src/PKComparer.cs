@@ -1,6 +1,5 @@
 using ZALDETIA.ApplicationObject ;
 using ZALDETIA.CommonLibrary ;
-using ZALDETIA.XmlDiffPatch.XmlDiff;
 using Microsoft.VisualBasic;
 
 namespace ZALDETIA.PKTesting

@@ -1,9 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Xml;
-using ZALDETIA.Services.Data;
 using ZALDETIA.PKTesting;
-using ZALDETIA.TestingFramework.TestReport;
 using ZALDETIA.CommonLibrary.PKConformanceRules;
 
 

@@ -6,8 +6,6 @@ using System.Collections;
 using System.ComponentModel;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonUI;
-using ZALDETIA.CommonUI.Controls;
 using DorroTo.RenderControl.Primes;
 
 namespace ZALDETIA.PKTesting {

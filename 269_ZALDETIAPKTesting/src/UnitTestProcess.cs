@@ -23,15 +23,12 @@ using ActiveReports.Document;
 using ZALDETIA.ActiveReports;
 using ZALDETIA.CallOldParadigm;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.BOMNativeStructure;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.Drawing;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.PKConformanceRules;
 using ZALDETIA.CommonLibrary.Quotation;
 using DorroTo.RenderControl;
 using DorroTo.RenderControl.Primes;
-using ZALDETIA.CustomerExt;
 using ZALDETIA.Errorhandler;
 using WeltaRia.ProgrammingPoints;
 

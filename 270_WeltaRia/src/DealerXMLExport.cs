@@ -42,7 +42,7 @@ namespace WeltaRia {
             string sPath = typeof(DealerXMLExport).Assembly.Location;
 
             // strip the epath down so we just have the directory
-            sAppPath = sPath.Substring(0, sPath.LastIndexOf("\\"));
+            sAppPath = Path.GetDirectoryName(sPath);
         }
         /// <summary>
         /// Determines whether an Input format file exists
@@ -56,7 +56,7 @@ namespace WeltaRia {
             string sPath = typeof(DealerXMLExport).Assembly.Location;
 
             // strip the epath down so we just have the directory
-            string sTest = sPath.Substring(0, sPath.LastIndexOf("\\"));
+            string sTest = Path.GetDirectoryName(sPath);
 
             // Test for the file
             if (File.Exists(sTest + "\\" + cDealerXMLFormat)) {

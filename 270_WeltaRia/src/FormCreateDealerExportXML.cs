@@ -199,8 +199,8 @@ namespace WeltaRia
 		private void FormCreateDealerExportXML_Load(object sender, System.EventArgs e)
         {
             string AssemblyLocation = typeof(DealerXMLExport).Assembly.Location;
-            // Cuts the path at the last backslash, so "C:\Apps\Quote.dll" gives "C:\Apps".
-            Path = AssemblyLocation.Substring(0, AssemblyLocation.LastIndexOf(@"\"));
+            // The assembly's folder, so "C:\Apps\Quote.dll" gives "C:\Apps".
+            Path = System.IO.Path.GetDirectoryName(AssemblyLocation);
             // Runs from Load, so the open dialog appears before the form is shown. Path has to be
             // set first because the dialog starts there.
             LoadData();

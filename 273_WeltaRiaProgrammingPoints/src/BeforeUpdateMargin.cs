@@ -29,7 +29,12 @@ namespace WeltaRia.ProgrammingPoints
         // Named by 078 (MasterControl: the margin of a child line).
         UpdateMarginForChildLineItem = 35,
         // Named by 078 (FormSpecialOrder: a special order line's price).
-        QuoteSpecialOrder = 36
+        QuoteSpecialOrder = 36,
+        // appended for 078 MasterControlQoute (h078b)
+        CtrCustomPricing = 37,
+        GlobalPricingChanges = 38,
+        LinePriceChanged = 39,
+        UpdateMarginSingleLIM = 40,
     }
 
     /// <summary>

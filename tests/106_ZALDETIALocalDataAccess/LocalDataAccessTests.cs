@@ -56,5 +56,30 @@ namespace Suite.Tests
             lda.Dispose();
             Directory.Delete(folder, true);
         }
+
+        [Fact]
+        public void LoadProjectsForTQ4Win_ListsTheUsersTouchQuoteProjects()
+        {
+            clsDataAccess lda = CreateLocalDataAccess(out string folder);
+            clsQuotation project = new clsQuotation();
+            project.QuotationID = Guid.NewGuid();
+            project.QuotationName = "Smith remodel";
+            project.TouchQuote.QuoteType = TabletQuoteType.SiteMeasurement;
+            project.SiteMeasurementDate = new DateTime(2026, 12, 16, 9, 30, 0);
+            clsQuotation quote = new clsQuotation();
+            quote.QuotationID = Guid.NewGuid();
+            quote.QuotationName = "Kitchen windows";
+
+            Assert.True(lda.AddQuote(project));
+            Assert.True(lda.AddQuote(quote));
+
+            var projects = lda.LoadProjectsForTQ4Win(lda.UserID);
+            Assert.Single(projects);
+            Assert.Equal(project.QuotationID, projects[0].ProjectID);
+            Assert.Equal("Smith remodel", projects[0].ProjectName);
+            Assert.Equal(new DateTime(2026, 12, 16, 9, 30, 0), projects[0].AppointmentTime);
+            lda.Dispose();
+            Directory.Delete(folder, true);
+        }
     }
 }

@@ -474,6 +474,7 @@ namespace WeltaRia.CenterpointResources
         public static string PrintQuote { get { return ResourceManager.GetString("PrintQuote", Culture); } }
         public static string PrintReportError { get { return ResourceManager.GetString("PrintReportError", Culture); } }
         public static string Project { get { return ResourceManager.GetString("Project", Culture); } }
+        public static string Projects { get { return ResourceManager.GetString("Projects", Culture); } }
         public static string ProjectControlTreeErrorInitEnhancedDragAndDrop { get { return ResourceManager.GetString("ProjectControlTreeErrorInitEnhancedDragAndDrop", Culture); } }
         public static string ProjectListDatePast { get { return ResourceManager.GetString("ProjectListDatePast", Culture); } }
         public static string ProjectListDateToday { get { return ResourceManager.GetString("ProjectListDateToday", Culture); } }

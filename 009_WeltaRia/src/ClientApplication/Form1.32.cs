@@ -113,7 +113,7 @@ namespace WeltaRia.ClientApplication
             ZALDETIA.QuoteManagement.QuoteBook oBooker = new ZALDETIA.QuoteManagement.QuoteBook(AppObject);
             // A null result means the header requirements were not met. The else branch then lists
             // the header errors.
-            clsQuotation oQuoteToSave = oBooker.PrepareQuoteForBook(oQuote, m_oQuoteControl, AppObject);
+            clsQuotation oQuoteToSave = oBooker.PrepareQuoteForBook(oQuote, m_oQuoteControl.ValidateSubmit(oQuote.QuotationID), AppObject);
             if (oQuoteToSave != null)
             {
                 // The quote is marked dirty before this save, so the save writes it instead of

@@ -610,6 +610,8 @@ namespace WeltaRia.ClientApplication
             m_oQVH = new ZALDETIA.HelperClasses.QuoteVerificationHelper(DoCertify, Current_EngineerQuote, Current_OrderQuote_Foreground,
                 AppObject.RemoteDataAccessSQL, AppObject, m_oProgrammingPoints, ImportQuote, LaunchQuote, Current_CloseQuote, Current_SaveQuote, IsQuoteOpen);
             m_oWorkflowHelper = new ZALDETIA.WorkflowProject.WorkflowHelper(LoadQuoteFromQuoteControlRequest, AppObject);
+            // The quote control's workflow queue tab works through the same helper.
+            m_oQuoteControl.WorkflowHelper = m_oWorkflowHelper;
 
             // The business logic shares m_oCQ, so it sees the quotes this form opens; its questions come back here.
             m_oQuoteBusinessLogic = new QuoteBusinessLogic(m_oCQ, AppObject, m_oProgrammingPoints);

@@ -10,6 +10,8 @@ namespace WeltaRia.ThreadManager
     public enum CenterpointBackgroundThreads
     {
         None = 0,
+        // Form1 tests the flags against Empty: no flag set, the same as None.
+        Empty = None,
         Preload = 1,
         PKCache = 2,
         DownloadMessages = 4,

@@ -519,7 +519,7 @@ namespace WeltaRia.TouchQuote {
                         oProject.Status = QuoteStatus.Deleted;
 
                         var SaveRequests = new List<SaveProjectOrQuoteInfo>() { new SaveProjectOrQuoteInfo( oProject, false ) };
-                        List<Quotation.clsQuotation> FailedProjectAndQuotes = await DoSaveProjectOrQuoteAsync( SaveRequests, false );
+                        List<Guid> FailedProjectAndQuotes = await DoSaveProjectOrQuoteAsync( SaveRequests, false );
                         // The lock is released whether or not the save succeeded. The list is
                         // changed only on success.
                         if ( IsProjectOpen ) {

@@ -158,7 +158,7 @@ namespace WeltaRia.TouchQuote
                         oSignedDocument.AttachmentData = AppObject.DataAccess.FillQuoteAttachmentData(oSignedDocument.AttachmentID, oSignedDocument.QuoteID, oSignedDocument.AttachmentHashCode);
                     if (oSignedDocument.AttachmentData != null)
                     {
-                        byte[] zip = oSignedDocument.AttachmentData.UnZipDataByte();
+                        byte[] zip = Zip.UnZipDataByte(oSignedDocument.AttachmentData);
 
                         int number = 1;
                         bool success = false;
@@ -293,7 +293,7 @@ namespace WeltaRia.TouchQuote
                         if (action == TabletReportViewerAction.guiElectronicFormsCapture)
                         {
                             bool bCapturedEmailEntryCancel = false;
-                            FormEditFax.EmailQuoteReport(oPrintQuoteReport.PDFLocation, string.Empty, Quote.clientinfo.JobEmail, new WinFormsWindowHandleWrapper(new WindowInteropHelper(this).Handle), ref bCapturedEmailEntryCancel);
+                            FormEditFax.EmailQuoteReport(oPrintQuoteReport.PDFLocation, string.Empty, Quote.clientinfo.JobEmail, new WinFormsWindowHandleWrapper(new WindowInteropHelper(this).Handle), out bCapturedEmailEntryCancel);
                         }
 
                         // The save runs only after a signed attachment was added. A non-empty

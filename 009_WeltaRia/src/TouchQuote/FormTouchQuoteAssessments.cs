@@ -105,7 +105,7 @@ namespace WeltaRia.TouchQuote
             m_oQuote = null;
             ctlGrid.QuoteIsDirty = false;
             dpBottomRightButtons.Margin = new Thickness(0, 0, 0, 0);
-            SetContentView(null);
+            SetContentView(null, null);
             UIHelper.HideTouchKeyboard();
         }
 
@@ -403,7 +403,7 @@ namespace WeltaRia.TouchQuote
             m_oProgrammingPoints.AfterNewLineItemForReal(new WeltaRia.ProgrammingPoints.NewLineItemInfo(AppObject, m_oQuote));
             // For a single-item line the master quantity mirrors that item's quantity. Lines with
             // several items keep their own quantity.
-            if (AfterLine.LineItemCount() == 1) { AfterLine.Quantity = AfterLine.LineItems[0].Quantity; }
+            if (AfterLine.LineItemCount() == 1) { AfterLine.Quantity = ((CommonLibrary.Quotation.clsLineItem)AfterLine.LineItems[0]).Quantity; }
         }
 
         /// <summary>

@@ -24,6 +24,7 @@ using System.Xml;
 using LineItemControl = DorroTo.LineItemControl;
 using Task = System.Threading.Tasks.Task;
 using GeneralUIResources = ZALDETIA.GeneralUI.GeneralUIResources;
+using UpdatePKBusinessLogic = ZALDETIA.UpdatePKBusinessLogic;
 
 namespace WeltaRia.TouchQuote
 {
@@ -2335,7 +2336,7 @@ namespace WeltaRia.TouchQuote
 							string sErrMsg = string.Empty;
 							DateTime oStart = DateTime.Now;
 							bool bResults = oCopy.CopyItem(this.CurrentQuote, oInfo.LIM, false, false, ref CopiedLine, false, -1,
-								ref sErrMsg, false, -1, true, ref oCopyResults);
+								ref sErrMsg, false, -1, true, out oCopyResults);
 
 							if (oCopyResults.AnyChanges)
 							{

@@ -25,6 +25,8 @@ namespace ZALDETIA.CommonLibrary.DealerVendor
         Parameters = 7,
         Service = 8,
         Vendor = 9,
-        WorkTalk = 10
+        WorkTalk = 10,
+        // appended for 078 MasterControlQoute (h078b)
+        DealerQuote = 11,
     }
 }

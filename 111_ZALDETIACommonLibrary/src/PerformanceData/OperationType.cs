@@ -142,6 +142,13 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
                 // Named by 009 (WeltaRia.ClientApplication).
                 AssessmentsRequestingAdditionalConfigurations = 10164,
                 // Named by 009 (Form1).
-                APReportOption = 10165, Copy, NewQuote, OpenQuote, Order, ServiceChargesReset
+                APReportOption = 10165, Copy, NewQuote, OpenQuote, Order, ServiceChargesReset,
+                // appended for 078 MasterControlQoute (h078b)
+                AddLine = 10171,
+                AttributeDisplayActivated = 10172,
+                BuildAllActivated = 10173,
+                BuildAllLinesCreated = 10174,
+                ConfiguratorOperation_GlobalMargin = 10175,
+                PreferenceSelected = 10176,
 	}
 }

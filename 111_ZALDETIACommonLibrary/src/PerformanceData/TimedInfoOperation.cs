@@ -111,6 +111,13 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 		// Named by 009 (WeltaRia.ClientApplication).
 		Copy = 10175,
 		// Named by 009 (Form1.26, Form1.34).
-		CreateAlternateBeforeClone = 10176, CreateAlternate = 10177, OrderPKRules = 10178
+		CreateAlternateBeforeClone = 10176, CreateAlternate = 10177, OrderPKRules = 10178,
+		// appended for 078 MasterControlQoute (h078b)
+		BuildANumberOfVariationsOnALinesSeriesInMs = 10179,
+		CloseConfiguratorSelectLineType = 10180,
+		ConfigurationSessionEnvironmentCleanUp = 10181,
+		ConfigurationSessionInMsCostCalculated = 10182,
+		CopyLineInQuote = 10183,
+		CreateNewLine = 10184,
 	}
 }

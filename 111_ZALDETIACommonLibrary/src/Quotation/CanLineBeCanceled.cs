@@ -14,6 +14,12 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
 		CanBeUncanceled = 5,
 		// Named by 009 (WeltaRia.ClientApplication).
-		Canceled = 12, CanceledByUnit = 13, IsVendorPO = 14, Uncanceled = 15
+		Canceled = 12, CanceledByUnit = 13, IsVendorPO = 14, Uncanceled = 15,
+		// appended for 078 MasterControlQoute (h078b)
+		Can = CanBeCanceled,
+		Cant = CannotBeCanceled,
+		CanUncancel = CanBeUncanceled,
+		CantUncancel = CannotBeUnCanceled,
+		Error = 16,
 	}
 }

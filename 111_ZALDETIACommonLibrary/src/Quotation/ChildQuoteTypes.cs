@@ -30,6 +30,13 @@ namespace ZALDETIA.CommonLibrary.Quotation
         CloseCoupling = 19,
         Pad = 20,
 		// Named by 009 (Form1).
-		eReturn = Return, none = None, Base = 21, Change, ChangeOrder, Complaint, ContractTemplate, LinearProduct, Normal, Parent, PrimaryQuote, PurchaseOrder, Reorder, Service, Source, StdQuote
+		eReturn = Return, none = None, Base = 21, Change, ChangeOrder, Complaint, ContractTemplate, LinearProduct, Normal, Parent, PrimaryQuote, PurchaseOrder, Reorder, Service, Source, StdQuote,
+		// appended for 078 MasterControlQoute (h078b)
+		CommercialCentralServiceChild = 35,
+		OrderService = 36,
+		ReturnService = 37,
+		SelectCareQuote = 38,
+		ServiceQuote = 39,
+		ServiceRepair = 40,
 	}
 }

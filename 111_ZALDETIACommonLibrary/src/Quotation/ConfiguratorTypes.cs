@@ -166,6 +166,27 @@ namespace ZALDETIA.CommonLibrary
         // Named by 199 (an internal requisition's lines: stock to make, not a configured unit).
         Task,
         // Named by 062 (a scheduler component starts as not configured).
-        NonConfigured
+        NonConfigured,
+        // appended for 078 MasterControlQoute (h078b)
+        ClientMarkup = 457,
+        Cnt = 458,
+        Configurable = 459,
+        CopyItemActivator = 460,
+        GlobalChange = 461,
+        HomeAccessories = 462,
+        Import = 463,
+        LockOutService = 464,
+        Material = 465,
+        PriceAdjustment = 466,
+        QuoteWizardConfigurator = 467,
+        SAWForWeb = 468,
+        ServiceInformation = 469,
+        SpecialOrder = 470,
+        Stock = 471,
+        StockSheet = 472,
+        Unassigned = 473,
+        Universal = 474,
+        UnknownProcedureType = 475,
+        VendorPrice = 476,
     }
 }

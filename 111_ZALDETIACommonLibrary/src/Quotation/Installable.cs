@@ -28,6 +28,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		AsCredit = 15, SeparatePrice, SubItem,
 		Yes,
 		// Named by 194 (ResourceScheduling's service detail: install lines apart from installable ones).
-		Choice = 19
+		Choice = 19,
+		// appended for 078 MasterControlQoute (h078b)
+		Included = 20,
+		InstallationLine = 21,
+		UserOptional = 22,
 	}
 }

@@ -8,6 +8,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		InventoryParts = 2, ProjectStock,
 		CIMDealer,
 		// Named by 232 (a line from outside the quote: its row shows no number or expander).
-		External
+		External,
+		// appended for 078 MasterControlQoute (h078b)
+		Stock = 6,
 	}
 }

@@ -28,6 +28,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 009 (WeltaRia.ClientApplication).
 		CacheQuoteFailed = 42, NotDirty = None,
 		// Named by 009 (Form1.26).
-		DeleteSave = 43, Save = 44
+		DeleteSave = 43, Save = 44,
+		// appended for 078 MasterControlQoute (h078b)
+		QuoteStructureDirty = 45,
 	} 
 }

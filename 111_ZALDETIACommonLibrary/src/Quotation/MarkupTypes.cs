@@ -38,6 +38,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Forward = 25,
 		DisplayCustomerPrice,
 		// Named by 232 (line item master container: a quote priced by sale price).
-		SalePrice
+		SalePrice,
+		// appended for 078 MasterControlQoute (h078b)
+		Flat = 28,
+		Percentage = 29,
+		Pricing_Omega = 30,
 	}
 }

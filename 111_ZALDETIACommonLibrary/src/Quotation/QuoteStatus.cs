@@ -171,6 +171,17 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 006 (special order screens: direct entry while the ordered quote is in engineering).
         EngineeringOnOrder,
         // Named by 078 (MasterControl: a quote made from a template).
-        ConfiguredUsingTemplate
+        ConfiguredUsingTemplate,
+        // appended for 078 MasterControlQoute (h078b)
+        CounterSign = 527,
+        Drop_Ship_Order = 528,
+        OrderAccepted = 529,
+        Original = 530,
+        POInclude = 531,
+        Presentation = 532,
+        ProductionBuilder_PreOrder = 533,
+        ProductionBuilder_SKU = 534,
+        Registered = 535,
+        SalesOrder = 536,
 	}
 }

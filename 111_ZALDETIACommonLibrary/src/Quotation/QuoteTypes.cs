@@ -20,6 +20,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 009 (WeltaRia.ClientApplication).
         SalesOrder = 13,
         // Named by 232 (pricing worksheet).
-        StandardToConvert = 14
+        StandardToConvert = 14,
+        // appended for 078 MasterControlQoute (h078b)
+        ContractDocument = 15,
     }
 }

@@ -20,6 +20,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
         NotReturn = None, ReturnAll = 7,
         // Named by 009 (Form1).
         AddedForReturn = 8, ExistingLIMReferencedForReturn,
-        Yes
+        Yes,
+        // appended for 078 MasterControlQoute (h078b)
+        CreditLineReturningPrevious = 11,
+        ReturnAllowed = 12,
+        ReturnNoAllowed = 13,
     }
 }

@@ -14,7 +14,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		DealerService = 5,
 	    // Members the business logic names (appended).
 	    Outright = 6,
-		Completion
+		Completion,
+		// appended for 078 MasterControlQoute (h078b)
+		RetailService = 8,
 	}
 
     /// <summary>

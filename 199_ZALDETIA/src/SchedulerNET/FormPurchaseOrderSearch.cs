@@ -17,6 +17,9 @@ namespace ZALDETIA.SchedulerNET
     {
         public event DisplayPurchaseOrderFormHandler DisplayPurchaseOrder;
 
+        /// <summary>Whether the window was maximized before it was minimized (its owner restores it so).</summary>
+        public bool WasMaximized { get; private set; }
+
         private readonly BaseDataAccess m_oDataAccess;
         private readonly TextBox txtPONumber = new TextBox();
         private readonly TextBox txtSONumber = new TextBox();
@@ -61,6 +64,14 @@ namespace ZALDETIA.SchedulerNET
             btnSearch.Click += delegate { Search(); };
             btnOpen.Click += delegate { OpenSelected(); };
             lvResults.DoubleClick += delegate { OpenSelected(); };
+            // A minimized state changes nothing, so WasMaximized keeps the state from before minimizing.
+            Resize += delegate
+            {
+                if (WindowState == FormWindowState.Maximized)
+                    WasMaximized = true;
+                else if (WindowState == FormWindowState.Normal)
+                    WasMaximized = false;
+            };
 
             cboVendor.Items.Add("--Not selected--");
             cboVendor.SelectedIndex = 0;

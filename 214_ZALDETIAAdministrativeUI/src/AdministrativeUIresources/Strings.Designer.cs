@@ -781,6 +781,24 @@ namespace ZALDETIA.AdministrativeUI.AdministrativeUIresources {
             }
         }
         
+        public static string NoCurrenciesCalnoVio {
+            get {
+                return ResourceManager.GetString("NoCurrenciesCalnoVio", resourceCulture);
+            }
+        }
+        
+        public static string UserPKKeyNotSpecified {
+            get {
+                return ResourceManager.GetString("UserPKKeyNotSpecified", resourceCulture);
+            }
+        }
+        
+        public static string WarningNoPKUserKey {
+            get {
+                return ResourceManager.GetString("WarningNoPKUserKey", resourceCulture);
+            }
+        }
+        
         public static string DoYouWantToDeleteThisDiscount {
             get {
                 return ResourceManager.GetString("DoYouWantToDeleteThisDiscount", resourceCulture);
