@@ -210,7 +210,7 @@ namespace ZALDETIA.AdministrativeUI
 					int x = 0;
 					// If this client has no value for the sales rep but its 'Parent' client does have one,
 					// that means that nothing was selected for Sales Rep in the CompanyInfo form.
-					if ((cd.SalesRepID == new Guid()) && (m_CurrentEditClient.SalesRepID != new Guid()))
+					if ((cd.SalesRepID == new Guid()) && (m_CurrentEditClient != null) && (m_CurrentEditClient.SalesRepID != new Guid()))
 					{
 						x = listCompanies.Items.Add(new ChildCompanyData(cd, m_CurrentEditClient.SalesRepID));
 					}

@@ -81,7 +81,7 @@ namespace TenTec.Windows.iGridLib
         public string Key { get; set; }
         public object Text { get; set; }
         public int Width { get; set; }
-        public iGColHdrStyle ColHdrStyle { get; set; }
+        public iGColHdrStyle ColHdrStyle { get; set; } = new iGColHdrStyle();
         public bool AllowGrouping { get; set; } = true;
         public bool AllowMoving { get; set; } = true;
         public iGCellStyle CellStyle { get; set; } = new iGCellStyle();

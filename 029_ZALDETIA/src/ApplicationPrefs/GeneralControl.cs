@@ -488,7 +488,7 @@ namespace ZALDETIA.ApplicationPrefs
             }
             else
             {
-                m_oAppObject.RemoteDataAccess.GetLocalizations(ref cultureList);
+                m_oAppObject.RemoteDataAccess.GetLocalizations(out cultureList);
             }
 
             // Rebuilt on every load. Entries whose culture cannot be constructed are skipped

@@ -35,7 +35,7 @@ namespace ZALDETIA.GeneralUI
         {
             m_oAppObject = appObject;
             // Any user type other than METRIC counts as imperial.
-            m_bUseImperialUnits = (m_oAppObject.User.ApplicationPreferences.UserType != clsApplicationPreferences.eUserType.METRIC);
+            m_bUseImperialUnits = (m_oAppObject.User.ApplicationPreferences.UserType != ManufacturerMeasurementTypes.Metric);
 
             SetIconFromWinFormsIcon(icon);
             m_octlInstallCharges = new ctlInstallationChargesControl();
@@ -49,7 +49,7 @@ namespace ZALDETIA.GeneralUI
             // The control asks to close through this event; the handler only sets a flag, so the
             // window closes on its next Loaded event rather than right away.
             m_octlInstallCharges.Closed += new Action(ctlInstallCharges_Closed);
-            m_octlInstallCharges.Initialize(m_oAppObject, InstallationChargeControlContext.NONE, null);
+            m_octlInstallCharges.Initialize(m_oAppObject, InstallationChargeControlContext.Normal, null);
 
             // The title uses the configured charge label in title case, with a read-only suffix
             // when the user cannot edit charges.

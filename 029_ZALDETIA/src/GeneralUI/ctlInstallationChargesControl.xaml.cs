@@ -541,7 +541,7 @@ namespace ZALDETIA.GeneralUI
 
                 // The new client's lock is taken before the old one is released. On failure the
                 // user keeps the lock and the charges they already hold.
-                Lock newLock = InstallationChargeHelper.AddClientLock(LockTypes.ClientInstallCharges, this.m_oAppObject, item.ID);
+                Lock newLock = InstallationChargeHelper.AddClientLock(LockTypes.InstallationChargeClient, this.m_oAppObject, item.ID);
 
                 if (newLock == null)
                 {
@@ -960,7 +960,7 @@ namespace ZALDETIA.GeneralUI
             {
                 // In a quote, units follow the user's preference. Conversion is required when that
                 // preference differs from the stored units.
-                this.m_bUseImperialUnits = this.m_oAppObject.User.ApplicationPreferences.UserType != UserTypes.Metric;
+                this.m_bUseImperialUnits = this.m_oAppObject.User.ApplicationPreferences.UserType != ManufacturerMeasurementTypes.Metric;
                 this.m_bUnitConversionRequired = this.m_bUseImperialUnits != this.m_bChargeUsesImperialUnits;
                 this.btnAdd.Visibility = System.Windows.Visibility.Collapsed;
                 this.btnEdit.Visibility = System.Windows.Visibility.Collapsed;
@@ -1081,8 +1081,8 @@ namespace ZALDETIA.GeneralUI
                 case InstallationChargeTypes.Material:
                     chargeType = CommonLibraryResources.Strings.Material;
                     break;
-                case InstallationChargeTypes.Both:
-                    // For Both, material is listed above labor, on separate lines.
+                case InstallationChargeTypes.MaterialAndLabor:
+                    // For MaterialAndLabor, material is listed above labor, on separate lines.
                     StringBuilder sb = new StringBuilder();
                     sb.Append(CommonLibraryResources.Strings.Material);
                     this.AppendString(sb, CommonLibraryResources.Strings.Labor, true);
@@ -1099,15 +1099,15 @@ namespace ZALDETIA.GeneralUI
 
             if (charge.DealerChargeType == InstallationChargeTypes.Material)
             {
-                this.AppendString(sbDealerType, this.GetInstallationType(charge.DealerMaterialType), true);
+                this.AppendString(sbDealerType, this.GetInstallationType((InstallationLaborTypes)charge.DealerMaterialType), true);
             }
             else if (charge.DealerChargeType == InstallationChargeTypes.Labor)
             {
                 this.AppendString(sbDealerType, this.GetInstallationType(charge.DealerLaborType), true);
             }
-            else if (charge.DealerChargeType == InstallationChargeTypes.Both)
+            else if (charge.DealerChargeType == InstallationChargeTypes.MaterialAndLabor)
             {
-                this.AppendString(sbDealerType, this.GetInstallationType(charge.DealerMaterialType), true);
+                this.AppendString(sbDealerType, this.GetInstallationType((InstallationLaborTypes)charge.DealerMaterialType), true);
                 this.AppendString(sbDealerType, this.GetInstallationType(charge.DealerLaborType), true);
             }
 
@@ -1149,15 +1149,15 @@ namespace ZALDETIA.GeneralUI
 
             if (charge.CustomerChargeType == InstallationChargeTypes.Material)
             {
-                this.AppendString(sbCustomerType, this.GetInstallationType(charge.CustomerMaterialType), true);
+                this.AppendString(sbCustomerType, this.GetInstallationType((InstallationLaborTypes)charge.CustomerMaterialType), true);
             }
             else if (charge.CustomerChargeType == InstallationChargeTypes.Labor)
             {
                 this.AppendString(sbCustomerType, this.GetInstallationType(charge.CustomerLaborType), true);
             }
-            else if (charge.CustomerChargeType == InstallationChargeTypes.Both)
+            else if (charge.CustomerChargeType == InstallationChargeTypes.MaterialAndLabor)
             {
-                this.AppendString(sbCustomerType, this.GetInstallationType(charge.CustomerMaterialType), true);
+                this.AppendString(sbCustomerType, this.GetInstallationType((InstallationLaborTypes)charge.CustomerMaterialType), true);
                 this.AppendString(sbCustomerType, this.GetInstallationType(charge.CustomerLaborType), true);
             }
 
@@ -1253,25 +1253,25 @@ namespace ZALDETIA.GeneralUI
                 case InstallationLaborTypes.FixedPrice:
                     installType = CommonLibraryResources.Strings.InstallTypeFixedPrice;
                     break;
-                case InstallationLaborTypes.Percent:
+                case InstallationLaborTypes.PercentOfLinePrice:
                     installType = CommonLibraryResources.Strings.InstallTypePercent;
                     break;
-                case InstallationLaborTypes.LengthPrice:
+                case InstallationLaborTypes.UOMLengthPrice:
                     installType = m_bUseImperialUnits ? CommonLibraryResources.Strings.InstallTypeLengthPriceImp : CommonLibraryResources.Strings.InstallTypeLengthPriceMetric;
                     break;
-                case InstallationLaborTypes.AreaPrice:
+                case InstallationLaborTypes.UOMSquarePrice:
                     installType = m_bUseImperialUnits ? CommonLibraryResources.Strings.InstallTypeAreaPriceImp : CommonLibraryResources.Strings.InstallTypeAreaPriceMetric;
                     break;
-                case InstallationLaborTypes.LengthPriceRange:
+                case InstallationLaborTypes.UOMLengthPriceRange:
                     installType = m_bUseImperialUnits ? CommonLibraryResources.Strings.InstallTypeLengthPriceRangeImp : CommonLibraryResources.Strings.InstallTypeLengthPriceRangeMetric;
                     break;
-                case InstallationLaborTypes.AreaPriceRange:
+                case InstallationLaborTypes.UOMSquarePriceRange:
                     installType = m_bUseImperialUnits ? CommonLibraryResources.Strings.InstallTypeAreaPriceRangeImp : CommonLibraryResources.Strings.InstallTypeAreaPriceRangeMetric;
                     break;
-                case InstallationLaborTypes.LengthPercentRange:
+                case InstallationLaborTypes.UOMLengthPercentRange:
                     installType = m_bUseImperialUnits ? CommonLibraryResources.Strings.InstallTypeLengthPctRangeImp : CommonLibraryResources.Strings.InstallTypeLengthPctRangeMetric;
                     break;
-                case InstallationLaborTypes.AreaPercentRange:
+                case InstallationLaborTypes.UOMSquarePercentRange:
                     installType = m_bUseImperialUnits ? CommonLibraryResources.Strings.InstallTypeAreaPctRangeImp : CommonLibraryResources.Strings.InstallTypeAreaPctRangeMetric;
                     break;
             }

@@ -137,7 +137,7 @@ namespace ZALDETIA.GeneralUI
                 System.Windows.Visibility.Collapsed);
                 m_octlInstallCharges.ChargeCheckChangedEvent += new ctlInstallationChargesControl.CheckChangedEventHandler(ChargeCheckChanged);
                 m_octlInstallCharges.ClientID = SourceClient;
-                m_octlInstallCharges.Initialize(m_oAppObject, InstallationChargeControlContext.BatchInstallationChargesToClients, null);
+                m_octlInstallCharges.Initialize(m_oAppObject, InstallationChargeControlContext.Client, null);
                 m_octlInstallCharges.Height = Double.NaN;
                 m_octlInstallCharges.Width = Double.NaN;
                 m_octlInstallCharges.Margin = new Thickness(5, 0, 5, 0);
@@ -318,7 +318,7 @@ namespace ZALDETIA.GeneralUI
                 foreach (NameGUID client in clientList)
                 {
                     // Lock
-                    clientLock = InstallationChargeHelper.AddClientLock(LockTypes.AddInstallationCharge, m_oAppObject, client.ID);
+                    clientLock = InstallationChargeHelper.AddClientLock(LockTypes.InstallationChargeClient, m_oAppObject, client.ID);
                     clientUOMLock = InstallationChargeHelper.AddClientLock(LockTypes.User_Defined_UOM, m_oAppObject, client.ID);
 
                     foreach (InstallationCategory category in categories)

@@ -67,8 +67,8 @@ namespace ZALDETIA.GeneralUI
 
             ResetEvent = new ManualResetEvent(false);
             m_oSourceColumn = SourceColumn;
-            // Last-modified details are shown only under note structure VERSION_3.
-            m_UseLastModifiedInfo = (m_oAppObject.AppConfig.NoteStructure == NoteStructureVersion.VERSION_3);
+            // Last-modified details are shown only under note structure PlainTextWithLastUpdated.
+            m_UseLastModifiedInfo = (m_oAppObject.AppConfig.NoteStructure == NoteStructureVersion.PlainTextWithLastUpdated);
 
             XmlDocument Document = new XmlDocument();
             
@@ -288,7 +288,7 @@ namespace ZALDETIA.GeneralUI
                     bool bColumnFound = false;
                     foreach (AssessmentTQColumn column in m_oAssessmentColumnsWithAssociatedNotes)
                     {
-                        if (m_oSourceColumn.SpecialColumnType != AssessmentTQSpecialColumnType.STANDARD)
+                        if (m_oSourceColumn.SpecialColumnType != AssessmentTQSpecialColumnType.None)
                         {
                             bColumnFound = column.SpecialColumnType == m_oSourceColumn.SpecialColumnType;
                         }
@@ -414,7 +414,7 @@ namespace ZALDETIA.GeneralUI
         // if we start adding additional buttons for other functions.  But I think for now we're OK.
         private void txtNotes_GotFocus(object sender, RoutedEventArgs e)
         {
-            UIHelper.DisplayTouchKeyboard();
+            UIHelper.DisplayTouchKeyboard(UIHelper.TouchKeyboardLayout.Default);
         }
         private bool m_bLayoutUpdated = false;
         private void UserControl_LayoutUpdated(object sender, EventArgs e)

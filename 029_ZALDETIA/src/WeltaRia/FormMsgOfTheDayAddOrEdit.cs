@@ -44,7 +44,7 @@ namespace WeltaRia
             {
                 // Brand associations are active only when the configured brand filter is anything
                 // other than NoFiltering.
-                m_bBrandAssociations = (int) appObj.AppConfig.BrandFilter != (int) BrandFilterOptions.NoFiltering;
+                m_bBrandAssociations = (int) appObj.AppConfig.BrandFilter != (int) BrandFilterType.NoFilter;
                 m_oAppObj = appObj;
                 if (m_oAppObj.AppConfig.ApplicationIconActual != null)
                     this.Icon = m_oAppObj.AppConfig.ApplicationIconActual;
@@ -97,14 +97,14 @@ namespace WeltaRia
                     ctrlBrandAssociations.Visible = false;
                     // Both controls move to the origin so that the application control alone fills
                     // the panel.
-                    ctrlApplicationAssociations.Location = ctrlBrandAssociations.Location = new Point(0, 0);
+                    ctrlApplicationAssociations.Location = ctrlBrandAssociations.Location = new System.Drawing.Point(0, 0);
                     ctrlApplicationAssociations.Dock = DockStyle.Fill;
                 }
             }
             else
             {
                 ctrlBrandAssociations.Visible = false;
-                ctrlApplicationAssociations.Location = ctrlBrandAssociations.Location = new Point(0, 0);
+                ctrlApplicationAssociations.Location = ctrlBrandAssociations.Location = new System.Drawing.Point(0, 0);
                 ctrlApplicationAssociations.Dock = DockStyle.Fill;
             }
 
@@ -197,7 +197,10 @@ namespace WeltaRia
             m_oMessage.Acknowledgeable = chkAcknowledegable.Checked;
             // A new message gets its ID only after this dialog returns, so its map may be keyed by
             // Guid.Empty. FormMsgOfTheDayEditor rekeys that entry.
-            m_oMessage.MessagesToApplications = this.ctrlApplicationAssociations.AssociatedApplications(m_oMessage.ID, this.m_lAvailableApplications);            
+            Dictionary<Guid, Dictionary<Guid, string>> associatedApplications = this.ctrlApplicationAssociations.AssociatedApplications(m_oMessage.ID, this.m_lAvailableApplications);
+            m_oMessage.MessagesToApplications.Clear();
+            foreach (KeyValuePair<Guid, Dictionary<Guid, string>> entry in associatedApplications)
+                m_oMessage.MessagesToApplications.Add(entry.Key, entry.Value);
         }
 
         /// <summary>

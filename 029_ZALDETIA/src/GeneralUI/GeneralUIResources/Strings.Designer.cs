@@ -3521,5 +3521,131 @@ namespace ZALDETIA.GeneralUI.GeneralUIResources {
                 return ResourceManager.GetString("YourSelectionIsNoLongerValidPleaseSelectAValidValueFromTheDropDownList", resourceCulture);
             }
         }
+        
+        /// <summary>
+        ///   Looks up a localized string similar to Add.
+        /// </summary>
+        public static string Add {
+            get {
+                return ResourceManager.GetString("Add", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Looks up a localized string similar to Categories.
+        /// </summary>
+        public static string Categorize {
+            get {
+                return ResourceManager.GetString("Categorize", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Looks up a localized string similar to Collapse All.
+        /// </summary>
+        public static string CollapseAll {
+            get {
+                return ResourceManager.GetString("CollapseAll", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Looks up a localized string similar to Copy.
+        /// </summary>
+        public static string Copy {
+            get {
+                return ResourceManager.GetString("Copy", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Looks up a localized string similar to Expand All.
+        /// </summary>
+        public static string ExpandAll {
+            get {
+                return ResourceManager.GetString("ExpandAll", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Looks up a localized string similar to Charge Type.
+        /// </summary>
+        public static string InstallChargeType {
+            get {
+                return ResourceManager.GetString("InstallChargeType", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Looks up a localized string similar to Customer Price/Percent.
+        /// </summary>
+        public static string InstallCustomerPricePercent {
+            get {
+                return ResourceManager.GetString("InstallCustomerPricePercent", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Looks up a localized string similar to Customer Type.
+        /// </summary>
+        public static string InstallCustomerType {
+            get {
+                return ResourceManager.GetString("InstallCustomerType", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Looks up a localized string similar to Dealer Price/Percent.
+        /// </summary>
+        public static string InstallDealerPricePercent {
+            get {
+                return ResourceManager.GetString("InstallDealerPricePercent", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Looks up a localized string similar to Dealer Type.
+        /// </summary>
+        public static string InstallDealerType {
+            get {
+                return ResourceManager.GetString("InstallDealerType", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Looks up a localized string similar to Overrides.
+        /// </summary>
+        public static string Overrides {
+            get {
+                return ResourceManager.GetString("Overrides", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Looks up a localized string similar to Remove Overrides.
+        /// </summary>
+        public static string RemoveOverrides {
+            get {
+                return ResourceManager.GetString("RemoveOverrides", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Looks up a localized string similar to Select All.
+        /// </summary>
+        public static string SelectAll {
+            get {
+                return ResourceManager.GetString("SelectAll", resourceCulture);
+            }
+        }
+        
+        /// <summary>
+        ///   Looks up a localized string similar to Select None.
+        /// </summary>
+        public static string SelectNone {
+            get {
+                return ResourceManager.GetString("SelectNone", resourceCulture);
+            }
+        }
     }
 }
