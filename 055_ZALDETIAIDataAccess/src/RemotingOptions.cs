@@ -132,6 +132,9 @@ namespace ZALDETIA.IDataAccess
         UnLocked = Unlocked, CheckedOutByMe = 24, GeneralLockFailed, ProcessingControl, ProcessingControlEngineering, ReadOnly, UserOpened,
         // appended for 078 MasterControlQoute (h078b)
         New = 30,
+        // appended for 078 MasterControlQoute (h078b)
+        QuoteSave = 31,
+        CachedQuote = 32,
     } // End of enum LockReason
 
     /// <summary>

@@ -129,7 +129,7 @@ namespace ZALDETIA.QuoteManagement
                 // holds any lookup error.
                 if (quotesToRestore.Count > 0)
                 {
-                    m_oAppObject.RemoteDataAccess.AddToRestoreQuoteQueue(quotesToRestore, m_oAppObject.User.UserID, m_oAppObject.User.MachineID, out quoteInfoList, out errorMessage);
+                    m_oAppObject.RemoteDataAccess.AddToRestoreQuoteQueue(quotesToRestore, m_oAppObject.User.UserID, m_oAppObject.User.MachineID, ref quoteInfoList, ref errorMessage);
                 }
 
                 if (errorMessage.Length > 0)
@@ -210,7 +210,7 @@ namespace ZALDETIA.QuoteManagement
                         if (m_oAppObject.RemoteDataAccessSQL.LockRestoreQuote(reportEntry.QuoteNumber, -1, out LockHandle))
                         {
                             bLockVerified = true;
-                            if (m_oAppObject.RemoteDataAccessSQL.RestoreQuoteFromArchive(reportEntry.QuoteNumber))
+                            if (m_oAppObject.RemoteDataAccessSQL.RestoreQuoteFromArchive(reportEntry.QuoteNumber, null, null))
                             {
                                 reportEntry.Status = "OK";
                                 m_lRestoredQuoteGuids.Add(quoteGuid);//List of quote guids which were restored.

@@ -103,7 +103,7 @@ namespace WeltaRia
 
         #region Public Methods Initialization
 
-        public void Initialize(clsApplicationObject appObject, ChargeList selectedCharges, clsLineItem lineItem, clsQuotation quote, bool singleLine, Window parentWindow, bool IsReadOnly, bool ForTouchQuoteForWindowsOS)
+        public void Initialize(clsApplicationObject appObject, ChargeList selectedCharges, clsLineItem lineItem, clsQuotation quote, bool singleLine, System.Windows.Window parentWindow, bool IsReadOnly, bool ForTouchQuoteForWindowsOS)
         {
             m_oAppObject = appObject;
             m_oSelectedCharges = selectedCharges;
@@ -117,7 +117,7 @@ namespace WeltaRia
             // The unit flags are compared once here; GetConvertedDimension relies on
             // m_bUnitConversionRequired being set before any override is shown or parsed.
             m_bChargeUsesImperialUnits = !m_oAppObject.AppConfig.InstallationChargesUseMetricUnits;
-            m_bUseImperialUnits = (m_oAppObject.User.ApplicationPreferences.UserType != UserType.Metric);
+            m_bUseImperialUnits = (m_oAppObject.User.ApplicationPreferences.UserType != ManufacturerMeasurementTypes.Metric);
             m_bUnitConversionRequired = !(m_bUseImperialUnits == m_bChargeUsesImperialUnits);
             
             // Bound by the checkbox template through RelativeSource, so this also enables or
@@ -608,7 +608,7 @@ namespace WeltaRia
             {
                 if (m_oAppObject.AppConfig.LineLevelInstallChargeMethod == InstallationChargeMethod.Absolute)
                 {
-                    m_oAvailableCategories = m_oAppObject.LocalDataAccess.GetInstallationCategories(m_iInstallChargeLicenseID, m_oAppObject.AppConfig.EnableInstallChargeFiltering);
+                    m_oAvailableCategories = m_oAppObject.LocalDataAccess.GetInstallationCategories(m_iInstallChargeLicenseID, m_oAppObject.AppConfig.EnableInstallChargeFiltering, null);
                 }
                 else if (m_oAppObject.AppConfig.LineLevelInstallChargeMethod == InstallationChargeMethod.Relative)
                 {
@@ -1046,7 +1046,7 @@ namespace WeltaRia
                             bool unused = false;
                             // The lock is released whether the server or local save failed or not,
                             // but only on paths where it was confirmed.
-                            appObject.RemoteDataAccess.GetQuoteUnLock(quote.QuotationID, out unused);
+                            appObject.RemoteDataAccess.GetQuoteUnLock(quote.QuotationID, ref unused);
                         }
                         else // some other process locked the quote
                         {

@@ -1,5 +1,5 @@
--- The local database's tables and columns that the local data access's quote, user, security and stock unit SQL names
--- (SQLite; clsDataAccess creates a missing .db3 file from it). Types: GUID for IDs that the code reads as Guid, INT for
+-- The local database's tables and columns that the local data access's quote, user, security, stock unit, print header, configurator version,
+-- licence and A/B test SQL names (SQLite; clsDataAccess creates a missing .db3 file from it). Types: GUID for IDs that the code reads as Guid, INT for
 -- the values it reads as Int32, BIT for flags it reads as bool, REAL for prices, DATETIME for dates, TEXT otherwise.
 CREATE TABLE Quotes (
     QuoteID GUID PRIMARY KEY NOT NULL,
@@ -54,7 +54,8 @@ CREATE TABLE UsersToClients (UserID GUID NOT NULL, ClientID GUID NOT NULL, PRIMA
 CREATE TABLE Configurators (
     ConfiguratorID GUID PRIMARY KEY NOT NULL, ConfiguratorType INT, ConfiguratorName TEXT, AssemblyName TEXT,
     ClassName TEXT, SecondaryClassName TEXT, LastUpdateCheck DATETIME, TTL INT,
-    PrefLastUpdated DATETIME, GCLastUpdated DATETIME, GCSLastUpdated DATETIME
+    PrefLastUpdated DATETIME, GCLastUpdated DATETIME, GCSLastUpdated DATETIME,
+    CurrentVersion GUID, SecondaryConfiguratorName TEXT, Preferences TEXT, GlobalChanges TEXT, GlobalChangesSeries TEXT, fldOrder INT
 );
 CREATE TABLE Brands (BrandID INT PRIMARY KEY NOT NULL, DisplayName TEXT);
 CREATE TABLE StockUnits (
@@ -79,3 +80,24 @@ CREATE TABLE MessageQueue (
     ErrorOccurred BIT, LocallyIssued BIT, ReasonForLocalDL INT, OverWriteLocalQuote BIT, Priority INT
 );
 CREATE TABLE MessageQueueProcessingErrors (MessageID GUID NOT NULL, ErrorMessage TEXT);
+CREATE TABLE Versions (
+    VersionID GUID PRIMARY KEY NOT NULL, ConfiguratorID GUID, Version INT, WorkingPath TEXT, PKVersion INT, PKType INT,
+    LocalDataAccessType INT, IncrementalPKType INT, CompiledPKDLLType INT, LastAccessed DATETIME
+);
+CREATE TABLE QuotePrintHeaders (QuotePrintHeaderID GUID PRIMARY KEY NOT NULL, HeaderName TEXT, AddressInfo TEXT, ImageHashCode TEXT);
+CREATE TABLE QuoteHeaderImages (ImageHashCode TEXT PRIMARY KEY NOT NULL, ImageComp BLOB);
+CREATE TABLE UsersToQuotePrintHeaders (
+    UserID GUID NOT NULL, QuotePrintHeaderID GUID NOT NULL, IsDefault BIT, AssignedBy INT, AssignedUserID GUID,
+    PRIMARY KEY (UserID, QuotePrintHeaderID)
+);
+CREATE TABLE TranslatedPrefsAndGCs (
+    ConfiguratorID GUID NOT NULL, LCID INT NOT NULL, Preferences TEXT, GlobalChanges TEXT, PRIMARY KEY (ConfiguratorID, LCID)
+);
+CREATE TABLE Applications (ApplicationID GUID PRIMARY KEY NOT NULL, Name TEXT);
+CREATE TABLE Licenses (LicenseID INT PRIMARY KEY NOT NULL, ApplicationID GUID);
+CREATE TABLE ClientsToLicenses (ClientID GUID NOT NULL, LicenseID INT NOT NULL, PRIMARY KEY (ClientID, LicenseID));
+CREATE TABLE PKVendors (ID INT PRIMARY KEY NOT NULL, BackendName TEXT, VendorStatus INT, UsesClientDatabase BIT);
+CREATE TABLE ABTestDefinitions (
+    TestCode TEXT PRIMARY KEY NOT NULL, Status INT, ActionCode TEXT, StartDate DATETIME, EndDate DATETIME, TestDefinition TEXT,
+    LastUpdated DATETIME
+);

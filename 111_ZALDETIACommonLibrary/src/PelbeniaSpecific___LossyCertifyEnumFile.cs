@@ -298,7 +298,9 @@ namespace ZALDETIA.CommonLibrary
 		// Named by 194 (ResourceScheduling): licence keys, so new values.
 		ImagingXP = 18, ParadigmCalendars = 19,
 		// Named by 029 (copying installation charges): a licence key, so a new value.
-		Contracts = 20
+		Contracts = 20,
+		// Named by 078 (line-level installation charges): a licence key, so a new value.
+		ProgrammingPoints = 21
 	}
 
 	public enum LimitedActionsStatusLevel

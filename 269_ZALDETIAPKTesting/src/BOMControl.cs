@@ -73,7 +73,7 @@ namespace ZALDETIA.PKTesting
                     if (m_btCurrentBOM != null)
                     {
                         string bomError = string.Empty;
-                        MultilevelBomWrappers = MultilevelBom.GetMultilevelBillOfMaterialsForLine(Zip.UnZipData(m_btCurrentBOM), ref bomError);
+                        MultilevelBomWrappers = MultilevelBom.GetMultilevelBillOfMaterialsForLine(Zip.UnZipData(m_btCurrentBOM), out bomError);
                     }
                 }
                 catch

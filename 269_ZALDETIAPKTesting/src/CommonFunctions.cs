@@ -11,7 +11,7 @@ using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.GeneralUI;
 using ZALDETIA.ApplicationObject;
-using PKTestingResources;
+using ZALDETIA.PKTesting.PKTestingResources;
 using System.Text;
 using Exception = System.Exception;
 

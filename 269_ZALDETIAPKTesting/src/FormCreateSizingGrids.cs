@@ -735,13 +735,13 @@ namespace ZALDETIA.PKTesting
 
             if (cbCustomSize.Checked)
             {
-                oCC.NewLineItemMasterFromFrameSize(iWSID, oGC, ref oBlankLIM, ref fWidth, ref fHeight, ref oResults, ref sDummy, ref oNomenclatureResultData, param.NomenclatureExists);
+                oCC.NewLineItemMasterFromFrameSize(iWSID, oGC, ref oBlankLIM, ref fWidth, ref fHeight, out oResults, out sDummy, ref oNomenclatureResultData, param.NomenclatureExists);
             }
             else
             {
                 // The null width and height strings ask for the first standard size, the same way
                 // generation starts.
-                oCC.NewLineItemMasterFromStandardSize(iWSID, oGC, ref oBlankLIM, ref sCurrWidth, ref sCurrHeight, ref sNextWidth, ref sNextHeight, ref oResults, ref sDummy, ref oNomenclatureResultData, param.NomenclatureExists);
+                oCC.NewLineItemMasterFromStandardSize(iWSID, oGC, ref oBlankLIM, ref sCurrWidth, ref sCurrHeight, out sNextWidth, out sNextHeight, out oResults, out sDummy, ref oNomenclatureResultData, param.NomenclatureExists);
             }
             // The identical call above runs untimed. Only this second call is measured, so any
             // one-time cost of the first call stays out of the per-case figure.
@@ -750,11 +750,11 @@ namespace ZALDETIA.PKTesting
 
             if (cbCustomSize.Checked)
             {
-                oCC.NewLineItemMasterFromFrameSize(iWSID, oGC, ref oBlankLIM, ref fWidth, ref fHeight, ref oResults, ref sDummy, ref oNomenclatureResultData, param.NomenclatureExists);
+                oCC.NewLineItemMasterFromFrameSize(iWSID, oGC, ref oBlankLIM, ref fWidth, ref fHeight, out oResults, out sDummy, ref oNomenclatureResultData, param.NomenclatureExists);
             }
             else
             {
-                oCC.NewLineItemMasterFromStandardSize(iWSID, oGC, ref oBlankLIM, ref sCurrWidth, ref sCurrHeight, ref sNextWidth, ref sNextHeight, ref oResults, ref sDummy, ref oNomenclatureResultData, param.NomenclatureExists);
+                oCC.NewLineItemMasterFromStandardSize(iWSID, oGC, ref oBlankLIM, ref sCurrWidth, ref sCurrHeight, out sNextWidth, out sNextHeight, out oResults, out sDummy, ref oNomenclatureResultData, param.NomenclatureExists);
             }
             oTimer.Stop();
 
@@ -1024,12 +1024,12 @@ namespace ZALDETIA.PKTesting
             if (IsCustomFrameSize)
             {
                 AddStatusMessage(param.ThreadedUI, PKTestingResources.Strings.Begin + strMessageHeader + GetWidthByHeight(fCurrWidth.ToString(), fCurrHeight.ToString(), true));
-                bSuccess = oCC.NewLineItemMasterFromFrameSize(iWSID, param.ChosenAttributesAsGC, ref oLIM, ref fCurrWidth, ref fCurrHeight, ref oResults, ref strBOM, ref nomenclatureInfo, param.NomenclatureExists);
+                bSuccess = oCC.NewLineItemMasterFromFrameSize(iWSID, param.ChosenAttributesAsGC, ref oLIM, ref fCurrWidth, ref fCurrHeight, out oResults, out strBOM, ref nomenclatureInfo, param.NomenclatureExists);
             }
             else
             {
                 AddStatusMessage(param.ThreadedUI, PKTestingResources.Strings.Begin + strMessageHeader + GetWidthByHeight(strCurrWidth, strCurrHeight, true));
-                bSuccess = oCC.NewLineItemMasterFromStandardSize(iWSID, param.ChosenAttributesAsGC, ref oLIM, ref strCurrWidth, ref strCurrHeight, ref strNextWidth, ref strNextHeight, ref oResults, ref strBOM, ref nomenclatureInfo, IsRunNomenclature());
+                bSuccess = oCC.NewLineItemMasterFromStandardSize(iWSID, param.ChosenAttributesAsGC, ref oLIM, ref strCurrWidth, ref strCurrHeight, out strNextWidth, out strNextHeight, out oResults, out strBOM, ref nomenclatureInfo, IsRunNomenclature());
             }
 
             // Failing on the first size returns before the test group is saved, so this window
@@ -1160,11 +1160,11 @@ namespace ZALDETIA.PKTesting
 
                 if (IsCustomFrameSize)
                 {
-                    bSuccess = oCC.NewLineItemMasterFromFrameSize(iWSID, gc, ref oLIM, ref fWidth, ref fHeight, ref oResults, ref sBOM, ref nomenclatureInfo, param.NomenclatureExists);
+                    bSuccess = oCC.NewLineItemMasterFromFrameSize(iWSID, gc, ref oLIM, ref fWidth, ref fHeight, out oResults, out sBOM, ref nomenclatureInfo, param.NomenclatureExists);
                 }
                 else
                 {
-                    bSuccess = oCC.NewLineItemMasterFromStandardSize(iWSID, gc, ref oLIM, ref sCurrentWidth, ref sCurrentHeight, ref sNextWidth, ref sNextHeight, ref oResults, ref sBOM, ref nomenclatureInfo, param.NomenclatureExists);
+                    bSuccess = oCC.NewLineItemMasterFromStandardSize(iWSID, gc, ref oLIM, ref sCurrentWidth, ref sCurrentHeight, out sNextWidth, out sNextHeight, out oResults, out sBOM, ref nomenclatureInfo, param.NomenclatureExists);
                 }
 
                 // The first failure stops the remaining combinations for this size. The false

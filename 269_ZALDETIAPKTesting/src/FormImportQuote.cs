@@ -18,7 +18,7 @@ using ZALDETIA.Errorhandler;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.PKTesting.Properties;
 using ZALDETIA.QuoteManagement;
-using PKTestingResources;
+using ZALDETIA.PKTesting.PKTestingResources;
 
 namespace ZALDETIA.PKTesting
 {

@@ -12,7 +12,7 @@ using ZALDETIA.CommonLibrary.PKConformanceRules;
 using ZALDETIA.GeneralUI;
 using WeltaRia;
 using WeltaRia.ProgrammingPoints;
-using PKTestingResources;
+using ZALDETIA.PKTesting.PKTestingResources;
 
 namespace ZALDETIA.PKTesting
 {

@@ -9,6 +9,7 @@ namespace ZALDETIA.PKTesting
     using System.Text;
     using System.Windows.Forms;
     using TenTec.Windows.iGridLib;
+    using ZALDETIA.PKTesting.PKTestingResources;
     #endregion
     /// <summary>
     /// The form allows the users to select which test sessions are used as baselines

@@ -1887,7 +1887,7 @@ namespace ZALDETIA.PKTesting
             PKTestRunSessionInformation PKTestSessionInfo,
             ZALDETIA.ApplicationObject.clsApplicationObject AppObject,
             PkTestingClass PKTestingClass,
-            ParadigmPlus.ProgrammingPoints.AProgrammingPoints ProgrammingPoints,
+            WeltaRia.ProgrammingPoints.AProgrammingPoints ProgrammingPoints,
             ZALDETIA.CommonLibrary.Quotation.clsQuotation Quote, int?[] iPKTestCaseIDs)
         {
             _bSavePKTestRunInfo = SavePKTestRunInfo;

@@ -1,6 +1,6 @@
 using ZALDETIA.CommonLibrary;
 using System.Windows.Forms;
-using PKTestingResources;
+using ZALDETIA.PKTesting.PKTestingResources;
 
 namespace ZALDETIA.PKTesting
 {

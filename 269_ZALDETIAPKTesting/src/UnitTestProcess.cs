@@ -18,7 +18,7 @@ using System.Windows.Forms;
 using System.Xml;
 using System.Xml.Linq;
 
-using ActiveReports.Document;
+using DataDynamics.ActiveReports.Document;
 
 using ZALDETIA.ActiveReports;
 using ZALDETIA.CallOldParadigm;
@@ -31,6 +31,7 @@ using DorroTo.RenderControl;
 using DorroTo.RenderControl.Primes;
 using ZALDETIA.Errorhandler;
 using WeltaRia.ProgrammingPoints;
+using ZALDETIA.ApplicationObject;
 
 #endregion
 
@@ -2903,7 +2904,7 @@ namespace ZALDETIA.PKTesting
 						cs.ClassToLoad = m_oConfiguratorClass;
 
 						//added for Issue#18417 to carry brand info into the test 
-						clsQuotation quote = CommonFunctions.SetupQuoteCloneForTestCase(m_oQuote, t.PKTest);
+						clsQuotation quote = CommonFunctions.SetupQuoteCloneForTestCase(m_oQuote, t.PKTest, null);
 						//end add for Issue#18417
 
 						int brandID = 0;

@@ -322,7 +322,7 @@ namespace ZALDETIA.PKTesting
         /// </summary>
         private ConfiguratorStruct GetConfiguratorInfo(int VersionID)
         {
-            long COSversion = oAppObject.LocalDataAccess.GetVersionID(VersionID, m_oType);
+            Guid COSversion = oAppObject.LocalDataAccess.GetVersionID(VersionID, m_oType);
 
             return oAppObject.LocalDataAccess.GetVersionInfo(COSversion);
         }

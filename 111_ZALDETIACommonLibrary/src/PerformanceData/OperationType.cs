@@ -150,5 +150,7 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
                 BuildAllLinesCreated = 10174,
                 ConfiguratorOperation_GlobalMargin = 10175,
                 PreferenceSelected = 10176,
+                // appended for 078 MasterControlQoute (h078b)
+                InstallationCharge = 10177,
 	}
 }

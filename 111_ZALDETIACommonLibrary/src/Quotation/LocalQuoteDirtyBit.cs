@@ -31,5 +31,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		DeleteSave = 43, Save = 44,
 		// appended for 078 MasterControlQoute (h078b)
 		QuoteStructureDirty = 45,
+		// appended for 078 MasterControlQoute (h078b)
+		Unknown = 46,
 	} 
 }

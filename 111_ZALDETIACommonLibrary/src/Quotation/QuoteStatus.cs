@@ -183,5 +183,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         ProductionBuilder_SKU = 534,
         Registered = 535,
         SalesOrder = 536,
+        // appended for 078 MasterControlQoute (h078b)
+        Locked = 537,
 	}
 }

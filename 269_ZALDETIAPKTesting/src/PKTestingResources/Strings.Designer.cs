@@ -1,4 +1,4 @@
-namespace PKTestingResources {
+namespace ZALDETIA.PKTesting.PKTestingResources {
     /// <summary>
     ///   A strongly-typed resource class, for looking up localized strings, etc.
     /// </summary>

@@ -41,5 +41,13 @@ namespace ZALDETIA.Errorhandler
 			Controls.Add(btnOK);
 			AcceptButton = btnOK;
 		}
+
+		/// <summary>
+		/// The same dialog with the calling window's icon.
+		/// </summary>
+		public ErrorHandler(System.Drawing.Icon icon, Exception error) : this(error)
+		{
+			Icon = icon;
+		}
 	}
 }
