@@ -235,12 +235,12 @@ namespace ZALDETIA.QuoteManagement
       }
       dgvAccessories.Refresh();
 
-      ExcludedDates edDateC32 = new ExcludedDates();
+      DorroTo.ZALDETIACalendarControl.ExcludedDates edDateC32 = new DorroTo.ZALDETIACalendarControl.ExcludedDates();
       edDateC32.MinDate = m_dtMinimumDateTime;
       dpHidden.ExcludedDays = edDateC32;
       // A separate ExcludedDates instance, so moving dpManufacturer's MinDate in CellClick never
       // shifts dpHidden's limit. dpManufacturer is also capped at one year from today.
-      edDateC32 = new ExcludedDates();
+      edDateC32 = new DorroTo.ZALDETIACalendarControl.ExcludedDates();
       edDateC32.MinDate = m_dtMinimumDateTime;
       edDateC32.MaxDate = DateTime.Today.AddYears(1);
       dpManufacturer.ExcludedDays = edDateC32;

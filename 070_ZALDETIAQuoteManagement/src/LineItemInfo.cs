@@ -7,6 +7,7 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.ProgrammingPoints;
 using DorroTo.ZALDETIACalendarControl;
+using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.ApplicationObject;
 
 namespace ZALDETIA.QuoteManagement
@@ -251,7 +252,7 @@ namespace ZALDETIA.QuoteManagement
 			// Allowed dates run from today to one year out.
 			if (m_oQuote.CustomerDeliveryDate != DateTime.MinValue)
 			{
-				ExcludedDates DeliveryExDays = new ExcludedDates();
+				DorroTo.ZALDETIACalendarControl.ExcludedDates DeliveryExDays = new DorroTo.ZALDETIACalendarControl.ExcludedDates();
 				DeliveryExDays.MinDate = DateTime.Today;
 				DeliveryExDays.MaxDate = DateTime.Today.AddYears(1);
 				datePickerDeliveryDate.ExcludedDays = DeliveryExDays;

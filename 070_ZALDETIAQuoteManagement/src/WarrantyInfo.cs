@@ -781,11 +781,11 @@ namespace ZALDETIA.QuoteManagement
                 if (m_oAppObject.User.Manufacturer)
                 {
                     //try using the SQL for better performance
-                    bFound = this.m_oAppObject.RemoteDataAccessSQL.FindQuoteForWarrantyInfo(origOrderNumber, ref quoteID, ref originalWarrantyInfoOrderID);
+                    bFound = this.m_oAppObject.RemoteDataAccessSQL.FindQuoteForWarrantyInfo(origOrderNumber, out quoteID, out originalWarrantyInfoOrderID);
                 }
                 else
                 {
-                    this.m_oAppObject.RemoteDataAccess.FindQuoteForWarrantyInfo(origOrderNumber, ref quoteID, ref originalWarrantyInfoOrderID);
+                    this.m_oAppObject.RemoteDataAccess.FindQuoteForWarrantyInfo(origOrderNumber, out quoteID, out originalWarrantyInfoOrderID);
                     bFound = quoteID != System.Guid.Empty;
                 }
 

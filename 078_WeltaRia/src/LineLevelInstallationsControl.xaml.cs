@@ -189,9 +189,8 @@ namespace WeltaRia
             tbHeightUnit.Text = m_bUseImperialUnits ? "in." : "cm";
             tbWidthUnit.Text = m_bUseImperialUnits ? "in." : "cm";
       
-            m_oInstallationCharges = new ctlInstallationChargesControl(visCO: Visibility.Collapsed, visKeepSeparate: Visibility.Collapsed,
-            visOverridesAmount: Visibility.Collapsed, visOverridesLabel: Visibility.Hidden, visOverridesRange: Visibility.Visible);
-            m_oInstallationCharges.Initialize(appObject, InstallationChargeControlContext.SpecialOrder, m_oQuote);
+            m_oInstallationCharges = new ctlInstallationChargesControl();
+            m_oInstallationCharges.Initialize(appObject, InstallationChargeControlContext.Quote, m_oQuote);
             m_oInstallationCharges.ValueOverride += SelectedInstallCharge_ValueOverride;
             m_oInstallationCharges.ChargeDeleted += SelectedInstallCharge_ChargeDeleted;
             m_oInstallationCharges.Width = Double.NaN;
@@ -849,8 +848,8 @@ namespace WeltaRia
 
         private void CalculatePricingTotals()
         {
-            m_oSelectedCharges.ComputePricing(line: m_oLine, isGlobal: false, context: m_oQuote.MarkupType, 
-            enableInstallChargeFiltering: m_oAppObject.AppConfig.EnableInstallChargeFiltering, userContext: m_oAppObject.User.UserContext);
+            m_oSelectedCharges.ComputePricing(m_oLine, false, m_oQuote.MarkupType, 
+            m_oAppObject.AppConfig.EnableInstallChargeFiltering, m_oAppObject.User.UserContext);
 
             tbLaborCustomer.Text = m_oSelectedCharges.CustomerLaborTotal.ToString("0.00");
             tbMaterialCustomer.Text = m_oSelectedCharges.CustomerMaterialTotal.ToString("0.00");
@@ -940,8 +939,8 @@ namespace WeltaRia
             clsLineItem li, clsLineItemMaster lim, clsQuotation quote, clsApplicationObject appObject, ChargeList oCL)
         {
             // Global changes are priced with filtering off, whatever the app setting.
-            oCL.ComputePricing(line: li, isGlobal: true, context: quote.MarkupType, 
-            enableInstallChargeFiltering: false, userContext: appObject.User.UserContext);
+            oCL.ComputePricing(li, true, quote.MarkupType, 
+            false, appObject.User.UserContext);
             // Merges the global list into the line's charges instead of replacing them.
             li.InstallationCharges.MergeLists(oCL);
 
@@ -974,8 +973,8 @@ namespace WeltaRia
             // produced.
             bool performanceLog = li.HasDirtyInstallationCharges();
 
-            li.InstallationCharges.ComputePricing(li, isGlobal: false, context: quote.MarkupType, 
-            enableInstallChargeFiltering: false, userContext: appObject.User.UserContext);
+            li.InstallationCharges.ComputePricing(li, false, quote.MarkupType, 
+            false, appObject.User.UserContext);
 
             // Direct save only when non-invoiceable charges alone changed on a locked quote; any
             // invoiceable change goes through the normal dirty-quote save below.

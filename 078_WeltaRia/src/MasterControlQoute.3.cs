@@ -407,11 +407,8 @@ namespace WeltaRia
 
                             //select the new line
                             LineItemEdited(lineItemMaster.LineItemMasterID);
-                            // Saving, refreshing and redisplaying all happen before AfterCommit,
-                            // so validation sees the line as it was stored. The dirty flag is set
-                            // last.
+                            // The dirty flag is set last.
                             DisplayQuote();
-                            AppObject.ValidationManager.AfterCommit(lineItemMaster, m_oQuote);
 
                             QuoteSetDirty(true, m_oQuote);
                             return;

@@ -20,5 +20,14 @@ namespace ZALDETIA.CommonLibrary
                     return null;
             }
         }
+
+        /// <summary>
+        /// Sets the password of the program's local database (re-keyed, and kept where the program reads it back).
+        /// False, with a message, when the database cannot take one.
+        /// </summary>
+        public static bool SetLocalDBPassword(string databasePath, string newPassword, out string errorMessage)
+        {
+            return DBFactory.SetCenterpointLocalDBPassword(databasePath, newPassword, out errorMessage);
+        }
     }
 }

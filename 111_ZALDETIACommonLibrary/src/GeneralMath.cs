@@ -26,7 +26,9 @@ namespace ZALDETIA.CommonLibrary
 			/// <summary>
 			/// Rounds up to the next higher number.
 			/// </summary>
-			Up
+			Up,
+			// 070's name for Down.
+			RoundDown = Down
 		}
 
 		/// <summary>

@@ -1555,6 +1555,8 @@ namespace ZALDETIA.CommonLibrary
 		Replace = 7,
 		// appended for 078 MasterControlQoute (h078b)
 		Customer = 8,
+		// Named by 070 (LineItemInfo: a reason code discount).
+		Discuda = 9,
 	}
 
 	public enum PricingDisplayLocations

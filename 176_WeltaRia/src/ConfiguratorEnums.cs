@@ -5,7 +5,9 @@ namespace WeltaRia
     /// </summary>
     public enum ConfiguratorDataAccessModes { Local, Remote, Mixed, RemoteOrMixed = 4,
         // Named by 006 (generating a BOM in a manufacturer environment).
-        Generation = 5 }
+        Generation = 5,
+        // Named by 269 (PK test case generation).
+        PKTesting = 6 }
 
     /// <summary>
     /// Normal is 0 and is the default when no code has been set.

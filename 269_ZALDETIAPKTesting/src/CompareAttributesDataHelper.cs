@@ -546,7 +546,7 @@ namespace ZALDETIA.PKTesting
                         if (secondLIM.LineItems.Count > lineIndex)
                         {
                             ZALDETIA.CommonLibrary.Quotation.clsLineItem li2 = (ZALDETIA.CommonLibrary.Quotation.clsLineItem)secondLIM.LineItems[lineIndex];
-                            float modifierValue = CommonFunctions.GetPriceMods(li2.PricingModifiers, priceMod1.Name);
+                            var modifierValue = CommonFunctions.GetPriceMods(li2.PricingModifiers, priceMod1.Name);
                             bool perfectMatchFound = false;
                             foreach (ZALDETIA.CommonLibrary.NameValue.clsNameValueVisible priceMod2 in li2.PricingModifiers)
                             {

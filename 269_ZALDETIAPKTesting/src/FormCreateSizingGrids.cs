@@ -416,7 +416,7 @@ namespace ZALDETIA.PKTesting
 
                     PreferenceGroup preferenceGroup = null;
                     CallConfigurator oCC = CommonFunctions.GetCallConfigurator(m_oVersionInfo, m_oAppObject, CommonFunctions.GetQuote(m_oAppObject, m_oClient.ID, null, null, false), Handle);
-                    oCC.DataAccessMode = ParadigmPlus.ConfiguratorDataAccessModes.PKTesting;
+                    oCC.DataAccessMode = WeltaRia.ConfiguratorDataAccessModes.PKTesting;
                     if (!oCC.GetAttributeListForPKTesting(m_oSelectedBrand.BrandID, ref preferenceGroup))
                     {
                         MessageBox.Show(this, PKTestingResources.Strings.FailedToLoadTheAttributeList, Text, MessageBoxButtons.OK, MessageBoxIcon.Error);
@@ -983,6 +983,16 @@ namespace ZALDETIA.PKTesting
             public IntPtr ParentWindowHandle;
             public bool NomenclatureExists;
             public WebConfiguratorContext ConfiguratorContext;
+        }
+
+        // Missing from the first commit; written from its caller (the worker thread of the Generate button): the test
+        // group and cases of each checked window set in turn, until the user cancels the progress box.
+        private void GenerateTestCases(GenerateTestCaseThreadParams param, bool IsCustomFrameSize)
+        {
+            for (int wsIdx = 0; wsIdx < param.WindowSets.Count && !param.ThreadedUI.Canceled; wsIdx++)
+            {
+                GenerateTestCasesForWSAndFrameSize(param, wsIdx, IsCustomFrameSize);
+            }
         }
 
         //Generates the test group and all test cases of a single window set

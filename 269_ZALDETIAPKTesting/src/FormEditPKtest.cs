@@ -575,7 +575,7 @@ namespace ZALDETIA.PKTesting
 		        // reason.
 		        oTempLine = new clsLineItem();
 		        oTempMaster.LineItems.Add(oTempLine);
-		        bResult = oConfiguratorControl.AddValueAdd(ref oTempMaster, ref oTempLine, oSimQuote, Guid.Empty, false, false);
+		        bResult = oConfiguratorControl.AddValueAdd(ref oTempMaster, ref oTempLine, oSimQuote.ClientID, Guid.Empty, false, false);
 		        if (bResult)
 		        {
 		            m_sProductCode = ((clsLineItem)oTempLine.LineItems[0]).ProductCode;

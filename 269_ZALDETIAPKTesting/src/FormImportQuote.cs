@@ -309,7 +309,7 @@ namespace ZALDETIA.PKTesting
                 {
                     // A line item master's configurator type is judged by its first line item.
                     // Masters with no line items are skipped.
-                    if (oLIM.LineItemCount() > 0 && oLIM.LineItems[0].ConfiguratorType == this.m_oGroup.ConfiguratorType)
+                    if (oLIM.LineItemCount() > 0 && ((clsLineItem)oLIM.LineItems[0]).ConfiguratorType == this.m_oGroup.ConfiguratorType)
                     {
                         this.LoadCurrentLineItemMaster(oQuote.UserQuoteNumber, oLIM);
                     }
@@ -327,7 +327,7 @@ namespace ZALDETIA.PKTesting
         {
             ListViewItem item = new ListViewItem();
             item.Text = oLIM.NumberForDisplay.ToString();
-            item.SubItems.Add(oLIM.LineItems[0].Description);
+            item.SubItems.Add(((clsLineItem)oLIM.LineItems[0]).Description);
 
             LineItemMasterWrapper wrap = new LineItemMasterWrapper(oLIM, QuoteNumber);
             // The wrapper rides in Tag so buttonAdd_Click can recover the master and its quote
@@ -406,7 +406,7 @@ namespace ZALDETIA.PKTesting
 
                 item.Text = wrapper.QuoteNumber;
                 item.SubItems.Add(oLIM.NumberForDisplay.ToString());
-                item.SubItems.Add(oLIM.LineItems[0].Description);
+                item.SubItems.Add(((clsLineItem)oLIM.LineItems[0]).Description);
                 item.Tag = wrapper;
                 this.listViewImportLineItems.Items.Add(item);
                 // The list view and the set must stay in step: the view is what the user sees and
@@ -755,7 +755,7 @@ namespace ZALDETIA.PKTesting
                                                     // wins, and unmatched lines are skipped without a
                                                     // message.
                                                     if (lim.NumberForDisplay.ToString() == sLineNumber.ToString() 
-                                                        && lim.LineItemCount() > 0 && lim.LineItems[0].ConfiguratorType == this.m_oGroup.ConfiguratorType)
+                                                        && lim.LineItemCount() > 0 && ((clsLineItem)lim.LineItems[0]).ConfiguratorType == this.m_oGroup.ConfiguratorType)
                                                     {
                                                         oLIM = lim;
                                                         break;

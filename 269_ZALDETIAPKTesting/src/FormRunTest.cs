@@ -280,7 +280,7 @@ namespace ZALDETIA.PKTesting
 				// Moving X left by 20 and widening by 20 keeps the right edge fixed: X 100, width
 				// 60 becomes X 80, width 80, and the edge stays at 160.
 				lblPriceDate.Text = "Effective Date";
-				lblPriceDate.Location = new Point(lblPriceDate.Location.X - 20, lblPriceDate.Location.Y);
+				lblPriceDate.Location = new System.Drawing.Point(lblPriceDate.Location.X - 20, lblPriceDate.Location.Y);
 				lblPriceDate.Size = new Size(lblPriceDate.Width + 20, lblPriceDate.Height);
 			}
 		}

@@ -1,6 +1,7 @@
 // Missing from the first commit; written from their callers in this part: ResultData (the result record of one test
-// case run), DrawingResultsControl and PKConversionControl (two of ResultsControl's tabs) and FormGroups (the PK test
-// groups window 009's Form1 opens).
+// case run), DrawingResultsControl and PKConversionControl (two of ResultsControl's tabs), FormGroups (the PK test
+// groups window 009's Form1 opens), the CSV report rows and list UnitTestProcess exports, and small dialogs
+// (FormImportPKTestAlreadyExists, EditPKPriceMod, FormImportQuoteErrors, FormCopyTest).
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -179,11 +180,11 @@ namespace ZALDETIA.PKTesting
                     if (value is byte[] bytes)
                         w.WriteBase64(bytes, 0, bytes.Length);
                     else if (value is PKTestPriceModList priceMods)
-                        w.WriteRaw(priceMods.GetSerialization());
+                        priceMods.WriteSerialization(w);
                     else if (value is PKConformanceRuleList rules)
-                        w.WriteRaw(rules.GetSerialization());
+                        rules.WriteSerialization(w);
                     else if (value is NomenclaturePKTestResultData nomenclature)
-                        w.WriteRaw(nomenclature.GetSerialization());
+                        nomenclature.GetSerialization(w);
                     else if (value is ArrayList list)
                         foreach (clsNameValueVisible mod in list)
                         {
@@ -316,12 +317,41 @@ namespace ZALDETIA.PKTesting
         }
     }
 
-    /// <summary>Shows the drawings of one test case side by side.</summary>
+    /// <summary>Shows the drawing data of one test case side by side (saved, PK 1, PK 2) under the comparison's message.</summary>
     public class DrawingResultsControl : UserControl
     {
-        public void Clear() { }
+        private readonly Label lblResult;
+        private readonly TextBox[] m_aDrawings = new TextBox[3];
 
-        public void LoadData(ResultData data, PkTestingClass oTest) { }
+        public DrawingResultsControl()
+        {
+            TableLayoutPanel table = new TableLayoutPanel { Dock = DockStyle.Fill, ColumnCount = 3, RowCount = 1 };
+            for (int i = 0; i < 3; i++)
+            {
+                table.ColumnStyles.Add(new ColumnStyle(SizeType.Percent, 33.3F));
+                m_aDrawings[i] = new TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Both, WordWrap = false, Dock = DockStyle.Fill };
+                table.Controls.Add(m_aDrawings[i], i, 0);
+            }
+            lblResult = new Label { Dock = DockStyle.Top, Height = 40 };
+            Controls.Add(table);
+            Controls.Add(lblResult);
+        }
+
+        public void Clear()
+        {
+            lblResult.Text = string.Empty;
+            foreach (TextBox drawing in m_aDrawings)
+                drawing.Text = string.Empty;
+        }
+
+        public void LoadData(ResultData data, PkTestingClass oTest)
+        {
+            Clear();
+            lblResult.Text = data.DrawingMatches ? "Drawings match." : data.DrawingErrorMessage;
+            byte[][] drawings = { data.DrawingSavedResult, data.DrawingPKResult1, data.DrawingPKResult2 };
+            for (int i = 0; i < 3; i++)
+                m_aDrawings[i].Text = drawings[i] == null || drawings[i].Length == 0 ? string.Empty : Zip.UnZipData(drawings[i]);
+        }
     }
 
     /// <summary>
@@ -451,5 +481,154 @@ namespace ZALDETIA.PKTesting
         {
             return base.WriteCSVString() + "," + ResultData.CSVSafeString(DrawingMatches) + "," + ResultData.CSVSafeString(ErrorMessage);
         }
+    }
+
+    /// <summary>Asks what to do with an imported PK test that is already in the database, and whether to do the same for the rest.</summary>
+    public class FormImportPKTestAlreadyExists : Form
+    {
+        private readonly RadioButton rbSkip, rbOverWrite, rbSaveAsNew;
+        private readonly CheckBox chkRemember;
+
+        public FormImportPKTestAlreadyExists(Icon icon, string message, bool rememberImportAction)
+        {
+            Label lblMessage = new Label { Text = message, Location = new Point(10, 10), Size = new Size(400, 60) };
+            rbOverWrite = new RadioButton { Text = "Overwrite the test in the database", Location = new Point(10, 75), Width = 400, Checked = true };
+            rbSaveAsNew = new RadioButton { Text = "Save the imported test as a new test", Location = new Point(10, 100), Width = 400 };
+            rbSkip = new RadioButton { Text = "Skip the imported test", Location = new Point(10, 125), Width = 400 };
+            chkRemember = new CheckBox { Text = "Do this for the remaining tests", Location = new Point(10, 155), Width = 400, Checked = rememberImportAction };
+            Button btnOK = new Button { Text = "OK", DialogResult = DialogResult.OK, Location = new Point(250, 190) };
+            Button btnCancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel, Location = new Point(335, 190) };
+            Controls.AddRange(new Control[] { lblMessage, rbOverWrite, rbSaveAsNew, rbSkip, chkRemember, btnOK, btnCancel });
+            ClientSize = new Size(420, 225);
+            Text = "Import PK Tests";
+            if (icon != null)
+                Icon = icon;
+            FormBorderStyle = FormBorderStyle.FixedDialog;
+            StartPosition = FormStartPosition.CenterParent;
+            MinimizeBox = MaximizeBox = false;
+            AcceptButton = btnOK;
+            CancelButton = btnCancel;
+        }
+
+        public ImportActions ImportAction
+        {
+            get { return rbSkip.Checked ? ImportActions.Skip : rbSaveAsNew.Checked ? ImportActions.SaveAsNew : ImportActions.OverWrite; }
+        }
+
+        public bool RememberImportAction { get { return chkRemember.Checked; } }
+    }
+
+    /// <summary>Edits one saved price mod of a PK test (name, value, visible); OK writes them back to the mod.</summary>
+    public class EditPKPriceMod : Form
+    {
+        public EditPKPriceMod(Icon icon, PKTestPriceMod mod)
+        {
+            TextBox txtName = new TextBox { Text = mod.ModName ?? string.Empty, Location = new Point(80, 10), Width = 220 };
+            TextBox txtValue = new TextBox { Text = mod.ModValue.ToString(CultureInfo.CurrentCulture), Location = new Point(80, 40), Width = 100 };
+            CheckBox chkVisible = new CheckBox { Text = "Visible", Checked = mod.ModVisible, Location = new Point(80, 70) };
+            Button btnOK = new Button { Text = "OK", Location = new Point(140, 105) };
+            Button btnCancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel, Location = new Point(225, 105) };
+            btnOK.Click += (s, e) =>
+            {
+                double value;
+                if (!double.TryParse(txtValue.Text, NumberStyles.Any, CultureInfo.CurrentCulture, out value))
+                {
+                    MessageBox.Show(this, "The value must be a number.", Text);
+                    return;
+                }
+                mod.ModName = txtName.Text;
+                mod.ModValue = value;
+                mod.ModVisible = chkVisible.Checked;
+                DialogResult = DialogResult.OK;
+            };
+            Controls.AddRange(new Control[] { new Label { Text = "Name", Location = new Point(10, 13), Width = 65 }, txtName,
+                new Label { Text = "Value", Location = new Point(10, 43), Width = 65 }, txtValue, chkVisible, btnOK, btnCancel });
+            ClientSize = new Size(310, 140);
+            Text = "Price Mod";
+            if (icon != null)
+                Icon = icon;
+            FormBorderStyle = FormBorderStyle.FixedDialog;
+            StartPosition = FormStartPosition.CenterParent;
+            MinimizeBox = MaximizeBox = false;
+            AcceptButton = btnOK;
+            CancelButton = btnCancel;
+        }
+    }
+
+    /// <summary>Shows how many PK tests a quote import could not make, and the import's error log.</summary>
+    public class FormImportQuoteErrors : Form
+    {
+        public FormImportQuoteErrors(string logFileName, int failedCount, string caption, Icon icon)
+        {
+            Label lblCount = new Label { Dock = DockStyle.Top, Height = 24, Text = failedCount + " PK test(s) could not be imported." };
+            TextBox txtLog = new TextBox { Multiline = true, ReadOnly = true, ScrollBars = ScrollBars.Both, WordWrap = false, Dock = DockStyle.Fill,
+                Text = File.Exists(logFileName) ? File.ReadAllText(logFileName) : string.Empty };
+            Button btnClose = new Button { Text = "Close", DialogResult = DialogResult.Cancel, Dock = DockStyle.Bottom };
+            Controls.Add(txtLog);
+            Controls.Add(lblCount);
+            Controls.Add(btnClose);
+            ClientSize = new Size(600, 400);
+            Text = caption;
+            if (icon != null)
+                Icon = icon;
+            StartPosition = FormStartPosition.CenterParent;
+            CancelButton = btnClose;
+        }
+    }
+
+    /// <summary>
+    /// Picks the group a PK test is copied or moved to (the groups of the same business and market segment and
+    /// configurator type), and for a copy the new test's name.
+    /// </summary>
+    public class FormCopyTest : Form
+    {
+        private readonly TextBox txtName;
+        private readonly Label lblName;
+        private readonly ComboBox cboGroup;
+
+        public FormCopyTest(Icon icon, string testName, int testGroupID, clsApplicationObject appObject, string action, ConfiguratorTypes type,
+            int busSegID, string marketSegID, ConfiguratorClasses configuratorClass, bool enableBrandFiltering)
+        {
+            lblName = new Label { Text = "Name", Location = new Point(10, 13), Width = 60 };
+            txtName = new TextBox { Text = testName ?? string.Empty, Location = new Point(75, 10), Width = 300 };
+            cboGroup = new ComboBox { Location = new Point(75, 40), Width = 300, DropDownStyle = ComboBoxStyle.DropDownList, DisplayMember = "Name" };
+            Button btnOK = new Button { Text = action, Location = new Point(215, 75) };
+            Button btnCancel = new Button { Text = "Cancel", DialogResult = DialogResult.Cancel, Location = new Point(300, 75) };
+            btnOK.Click += (s, e) =>
+            {
+                if (cboGroup.SelectedItem == null || (ShowName && txtName.Text.Trim().Length == 0))
+                    return;
+                DialogResult = DialogResult.OK;
+            };
+            Controls.AddRange(new Control[] { lblName, txtName, new Label { Text = "Group", Location = new Point(10, 43), Width = 60 }, cboGroup, btnOK, btnCancel });
+            ClientSize = new Size(385, 110);
+            Text = action + " PK Test";
+            if (icon != null)
+                Icon = icon;
+            FormBorderStyle = FormBorderStyle.FixedDialog;
+            StartPosition = FormStartPosition.CenterParent;
+            MinimizeBox = MaximizeBox = false;
+            AcceptButton = btnOK;
+            CancelButton = btnCancel;
+
+            foreach (PKTestGroup group in appObject.PKTestDataAccess.GetAllPKTestGroups(Guid.Empty, busSegID, marketSegID, appObject.User.UserID))
+            {
+                if (group.ConfiguratorType != type)
+                    continue;
+                cboGroup.Items.Add(group);
+                if (group.PKTestGroupID == testGroupID)
+                    cboGroup.SelectedItem = group;
+            }
+        }
+
+        public bool ShowName
+        {
+            get { return txtName.Visible; }
+            set { txtName.Visible = lblName.Visible = value; }
+        }
+
+        public string TestName { get { return txtName.Text.Trim(); } }
+
+        public int TestGroupID { get { return ((PKTestGroup)cboGroup.SelectedItem).PKTestGroupID; } }
     }
 }

@@ -3452,7 +3452,7 @@ namespace ZALDETIA.PKTesting
 						// && binds tighter than ||, so rules with errors are always listed and
 						// successful ones only when includeSuccessfulTests is set. Rules with any
 						// other run status are never listed.
-						if (includeSuccessfulTests && rule.RunStatus == RuleRunStatuses.CompletedSuccessfully || rule.RunStatus == RuleRunStatuses.CompletedWithErrors)
+						if (includeSuccessfulTests && rule.RunStatus == RuleRunStatuses.Passed || rule.RunStatus == RuleRunStatuses.Failed)
 						{
 							oRow = new CSVReportRowConformanceRule(to.ResultData.GroupID, to.ResultData.GroupName, to.ResultData.ID, to.Name);
 							oRow.RuleType = rule.Name;

@@ -37,6 +37,9 @@ namespace WeltaRia.ProgrammingPoints
         GlobalPricingChanges = 38,
         LinePriceChanged = 39,
         UpdateMarginSingleLIM = 40,
+        // Named by 070 (LineItemInfo: a margin update from the line item info window).
+        UpdateMarginFromQuote_LineItem = 41,
+        UpdateMarginFromQuote_LineItemMaster = 42,
     }
 
     public class AfterUpdateMarginParameters : BaseLineItemProgrammingPointParams

@@ -18,7 +18,7 @@ namespace TenTec.Windows.iGridLib
     public enum iGContentAlignment { TopLeft, TopCenter, TopRight, MiddleLeft, MiddleCenter, MiddleRight, BottomLeft, BottomCenter, BottomRight }
 
     public enum iGRowResizeMode { None, ColumnHeaderAndRows, NotAllowed }
-    public enum iGRowSelectionInCellModeTypes { None, CurCellRow, SingleRow }
+    public enum iGRowSelectionInCellModeTypes { None, CurCellRow, SingleRow, MultipleRows }
     [Flags] public enum iGStringFormatFlags { None = 0, WordBreak = 1, WordWrap = 2, EndEllipsis = 4 }
     [Flags] public enum iGCellTypeFlags { None = 0, NoTextEdit = 1, DisplayStringCollection = 2, DropDownControl = 4, EditEnabled = 8 }
     public enum iGBorderStyle { None, Flat, System }
@@ -90,7 +90,17 @@ namespace TenTec.Windows.iGridLib
         public iGSortType SortType { get; set; }
         public bool CustomGrouping { get; set; }
         public bool Visible { get; set; } = true;
+        public int MinWidth { get; set; }
+        public int MaxWidth { get; set; }
+        public iGSortOrder SortOrder { get; set; }
         public iGColPattern Clone() { iGColPattern p = (iGColPattern)MemberwiseClone(); p.CellStyle = CellStyle == null ? null : CellStyle.Clone(); return p; }
+    }
+
+    /// <summary>A cell as the designer lays it out: its value and style, given to AddRange with the row patterns.</summary>
+    public class iGCellPattern
+    {
+        public object Value { get; set; }
+        public iGCellStyle Style { get; set; }
     }
 
     public class iGRowPattern

@@ -443,6 +443,23 @@ namespace TenTec.Windows.iGridLib
             for (int i = 0; i < count; i++) RemoveAt(index);
         }
 
+        /// <summary>Adds one row per pattern; the cell patterns fill the rows' cells in order, row after row.</summary>
+        public void AddRange(iGRowPattern[] rowPatterns, iGCellPattern[] cellPatterns)
+        {
+            int cellsPerRow = rowPatterns.Length == 0 ? 0 : cellPatterns.Length / rowPatterns.Length;
+            for (int r = 0; r < rowPatterns.Length; r++)
+            {
+                iGRow row = Add(rowPatterns[r]);
+                for (int c = 0; c < cellsPerRow && c < m_oGrid.Cols.Count; c++)
+                {
+                    iGCellPattern cell = cellPatterns[r * cellsPerRow + c];
+                    row.Cells[c].Value = cell.Value;
+                    if (cell.Style != null)
+                        row.Cells[c].Style = cell.Style;
+                }
+            }
+        }
+
         public iGRow Insert(int index)
         {
             var row = new iGRow(m_oGrid);

@@ -30,6 +30,38 @@ namespace ZALDETIA.CommonLibrary.PKConformanceRules
             return this.Exists(rule => rule.RunStatus == RuleRunStatuses.Failed);
         }
 
+        /// <summary>
+        /// The rules whose last run failed.
+        /// </summary>
+        public System.Collections.Generic.List<PKConformanceRule> FailedRules()
+        {
+            return this.FindAll(rule => rule.RunStatus == RuleRunStatuses.Failed);
+        }
+
+        /// <summary>
+        /// The rules' run results for a test report, under an element of the given name: one Rule element each with
+        /// its name, run status, failed record count and output message.
+        /// </summary>
+        public string GetReportXML(string elementName)
+        {
+            StringBuilder sb = new StringBuilder();
+            using (XmlWriter writer = XmlWriter.Create(sb, new XmlWriterSettings { OmitXmlDeclaration = true, ConformanceLevel = ConformanceLevel.Fragment }))
+            {
+                writer.WriteStartElement(elementName);
+                foreach (PKConformanceRule rule in this)
+                {
+                    writer.WriteStartElement("Rule");
+                    writer.WriteElementString("Name", rule.Name ?? string.Empty);
+                    writer.WriteElementString("RunStatus", rule.RunStatus.ToString());
+                    writer.WriteElementString("FailedRecordCount", rule.FailedRecordCount.ToString());
+                    writer.WriteElementString("RunOutputMessage", rule.RunOutputMessage ?? string.Empty);
+                    writer.WriteEndElement();
+                }
+                writer.WriteEndElement();
+            }
+            return sb.ToString();
+        }
+
         public string GetSerialization()
         {
             StringBuilder sb = new StringBuilder();

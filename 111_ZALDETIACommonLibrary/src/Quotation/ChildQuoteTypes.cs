@@ -38,5 +38,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		SelectCareQuote = 38,
 		ServiceQuote = 39,
 		ServiceRepair = 40,
+		// Named by 070 (LineItemInfo).
+		OrderEntry = 41,
 	}
 }

@@ -188,5 +188,11 @@ namespace ZALDETIA.CommonLibrary
         Universal = 474,
         UnknownProcedureType = 475,
         VendorPrice = 476,
+        // Named by 070 (LineItemInfo).
+        ExcludedLine = 477,
+        ReferenceLibrary = 478,
+        BranchCatalog = 479,
+        CatalogWindow = 480,
+        ThirdPartyManaged = 481,
     }
 }

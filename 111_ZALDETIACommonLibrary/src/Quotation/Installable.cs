@@ -33,5 +33,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Included = 20,
 		InstallationLine = 21,
 		UserOptional = 22,
+		// Named by 070 (LineItemInfo: whether the line can take an install).
+		Unavailable = 23,
+		No = 24,
+		Unknown = 25,
 	}
 }

@@ -43,5 +43,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Flat = 28,
 		Percentage = 29,
 		Pricing_Omega = 30,
+		// Named by 070 (LineItemInfo).
+		CostBasedMarkup = 31,
+		ListBasedMarkup = 32,
 	}
 }

@@ -185,5 +185,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         SalesOrder = 536,
         // appended for 078 MasterControlQoute (h078b)
         Locked = 537,
+        // Named by 070 (LineItemInfo).
+        EditedForComputerPricing = 538,
+        Budget = 539,
 	}
 }

@@ -23,5 +23,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         StandardToConvert = 14,
         // appended for 078 MasterControlQoute (h078b)
         ContractDocument = 15,
+        // Named by 070 (LineItemInfo).
+        CostBasedPricing = 16,
     }
 }

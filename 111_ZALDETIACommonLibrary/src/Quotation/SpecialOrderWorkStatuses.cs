@@ -7,5 +7,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		WIP,
 		Return,
 		Inactive = 4,
+		// Named by 070 (LineItemInfo).
+		NotStarted = 5,
 	}
 }

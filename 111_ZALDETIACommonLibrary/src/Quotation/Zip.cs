@@ -13,6 +13,27 @@ namespace ZALDETIA.CommonLibrary
     {
         private const string EntryName = "data";
 
+        /// <summary>
+        /// Extracts the archive's entries whose names fit one of the patterns (wildcards, e.g. "*.pk") into the
+        /// folder, overwriting files of the same name.
+        /// </summary>
+        public static void UnZipFile(string zipFileName, string targetFolder, string password, string[] patterns)
+        {
+            using (ZipFile archive = ZipFile.Read(zipFileName))
+            {
+                foreach (ZipEntry entry in archive)
+                {
+                    if (entry.IsDirectory || !patterns.Any(pattern => Microsoft.VisualBasic.CompilerServices.LikeOperator.LikeString(
+                        Path.GetFileName(entry.FileName), pattern, Microsoft.VisualBasic.CompareMethod.Text)))
+                        continue;
+                    if (string.IsNullOrEmpty(password))
+                        entry.Extract(targetFolder, ExtractExistingFileAction.OverwriteSilently);
+                    else
+                        entry.ExtractWithPassword(targetFolder, ExtractExistingFileAction.OverwriteSilently, password);
+                }
+            }
+        }
+
         public static byte[] ZipData(string text)
         {
             return ZipData(ConvertStringToUTF8WithBOMEncodedBinaryData(text));

@@ -1063,6 +1063,35 @@ namespace ZALDETIA.LocalDataAccess
             }
         }
 
+        /// <summary>
+        /// Gives the local SQLCE database a new password: re-keys the database (a compact from the current password,
+        /// read as GetPassword reads it, to the new one) and then writes the new password to the .dat file beside it,
+        /// encrypted as GetCenterpointLocalDBPasswordFromFile reads it back. Other kinds of database keep no password of
+        /// their own here: false, with a message.
+        /// </summary>
+        internal static bool SetCenterpointLocalDBPassword(string dbLocation, string newPassword, out string errorMessage)
+        {
+            errorMessage = string.Empty;
+            if (GetDataProviderType(dbLocation) != DataProviderType.SQLCE)
+            {
+                errorMessage = "Only a SQL CE local database has a password that can be set.";
+                return false;
+            }
+
+            string compactMessage;
+            CompactDatabase(DataProviderType.SQLCE, dbLocation, GetPassword(DataProviderType.SQLCE, dbLocation), newPassword, out compactMessage);
+            File.WriteAllBytes(Path.GetDirectoryName(dbLocation) + @"\" + Path.GetFileNameWithoutExtension(dbLocation) + ".dat",
+                Encrypt(new WeltaRia.WebCommon.Encryption.Data(newPassword, WeltaRia.WebCommon.Encryption.Data.CODE_PAGE_1252), GetPasswordEncKey()).Bytes);
+            return true;
+        }
+
+        private static WeltaRia.WebCommon.Encryption.Data Encrypt(WeltaRia.WebCommon.Encryption.Data value, byte[] key)
+        {
+            // The inverse of Decrypt: TripleDES, PackData true.
+            var provider = new WeltaRia.WebCommon.Encryption.Symmetric(WeltaRia.WebCommon.Encryption.Symmetric.Provider.TripleDES, true);
+            return provider.Encrypt(value, new WeltaRia.WebCommon.Encryption.Data(key));
+        }
+
         private static string GetCenterpointLocalDBPasswordFromFile(string sFile)
         {
             string retValue = null;

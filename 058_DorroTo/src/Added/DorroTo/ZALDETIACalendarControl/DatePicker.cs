@@ -78,6 +78,22 @@ namespace DorroTo.ZALDETIACalendarControl
                 Value = date;
         }
 
+        // Drops a calendar down at the given point of the parent (070's ship date grid opens a hidden picker over the
+        // clicked cell this way); the day chosen there is picked as if typed in, and the calendar closes.
+        public void LaunchDatePicker(System.Drawing.Point location)
+        {
+            MonthCalendar calendar = new MonthCalendar { MaxSelectionCount = 1 };
+            if (ExcludedDays.MinDate > calendar.MinDate && ExcludedDays.MinDate < calendar.MaxDate) calendar.MinDate = ExcludedDays.MinDate.Date;
+            if (ExcludedDays.MaxDate < calendar.MaxDate && ExcludedDays.MaxDate > calendar.MinDate) calendar.MaxDate = ExcludedDays.MaxDate.Date;
+            if (value != DateTime.MinValue && value >= calendar.MinDate && value <= calendar.MaxDate) calendar.SetDate(value);
+            ToolStripDropDown dropDown = new ToolStripDropDown { Padding = Padding.Empty };
+            dropDown.Items.Add(new ToolStripControlHost(calendar) { Padding = Padding.Empty });
+            calendar.DateSelected += (s, e) => { dropDown.Close(); Pick(e.Start.Date); };
+            dropDown.Closed += (s, e) => dropDown.Dispose();
+            Control owner = Parent ?? this;
+            dropDown.Show(owner, location);
+        }
+
         // A date the user picks: refused (the shown date goes back) when it is excluded and the days are locked.
         private void Pick(DateTime date)
         {
