@@ -384,12 +384,12 @@ namespace WeltaRia
                         }
                         else
                         {
-                            this.QuoteSetDirty(true, m_oQuote);
+                            QuoteSetDirty(true, m_oQuote);
                         }
                     }
                     else
                     {
-                        this.QuoteSetDirty(true, m_oQuote);
+                        QuoteSetDirty(true, m_oQuote);
                     }
                }
             }   

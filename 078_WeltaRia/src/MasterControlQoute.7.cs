@@ -312,7 +312,7 @@ namespace WeltaRia
 					if (QD.UserMadeChanges)
 					{
 						this.UpdatePricingTotals();
-						this.QuoteSetDirty(true, m_oQuote);
+						QuoteSetDirty(true, m_oQuote);
 					}
 				}
 				else
@@ -375,7 +375,7 @@ namespace WeltaRia
 						{
 							this.UpdateMargin();
 							this.DisplayQuote(m_bOpenFromOrderHoldForm);
-							this.QuoteSetDirty(true, m_oQuote);
+							QuoteSetDirty(true, m_oQuote);
 						}
 					}
 
@@ -573,7 +573,7 @@ namespace WeltaRia
 							m_oProgrammingPoints.AfterEditLineItem(oParams);
                             
 							this.DisplayQuote(m_bOpenFromOrderHoldForm);
-							this.QuoteSetDirty(true, m_oQuote);
+							QuoteSetDirty(true, m_oQuote);
 
 							if (lineItemMasterContainer.QuoteView)
 							{
@@ -686,7 +686,7 @@ namespace WeltaRia
 
 					if (bEdited)
 					{
-						this.QuoteSetDirty(true, m_oQuote);
+						QuoteSetDirty(true, m_oQuote);
 					}
 				}
 				
@@ -850,7 +850,7 @@ namespace WeltaRia
 						}
 						else
 						{
-							this.QuoteSetDirty(true, m_oQuote);
+							QuoteSetDirty(true, m_oQuote);
 							DisplayQuote();
 						}
 
@@ -887,7 +887,7 @@ namespace WeltaRia
 				if (m_oProgrammingPoints.ImportCustomPricingFromExternalApp(oParams))
 				{
 					UpdatePricingTotals();
-					this.QuoteSetDirty(true, m_oQuote);
+					QuoteSetDirty(true, m_oQuote);
 				}
 
 			}

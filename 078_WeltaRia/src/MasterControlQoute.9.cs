@@ -173,7 +173,7 @@ namespace WeltaRia
         }
 
         private void wpfLineItemControl_LineItemDirty(clsLineItemMaster lineitemMaster, clsLineItem lineItem) {
-            this.QuoteSetDirty(true, m_oQuote);
+            QuoteSetDirty(true, m_oQuote);
         }
 
         private void wpfLineItemControl_LineItemSelected(clsLineItemMaster lineitemMaster, clsLineItem lineItem)
@@ -362,7 +362,7 @@ namespace WeltaRia
                     break;
                 case LineItemEditType.LineNumber:
                     refreshLineItems = true;
-                    this.QuoteSetDirty(true, m_oQuote);
+                    QuoteSetDirty(true, m_oQuote);
                     this.m_bRefreshQuoteWhenSwitchView = true;
                     // int.Parse throws on non-numeric text, which leaves the quote already marked
                     // dirty and the refresh flag set by the lines above.
@@ -370,7 +370,7 @@ namespace WeltaRia
                     break;
                 case LineItemEditType.Rejected:
                     lineitemMaster.Rejected = (bool)newData.NewData;
-                    this.QuoteSetDirty(true, m_oQuote);
+                    QuoteSetDirty(true, m_oQuote);
                     break;
                 case LineItemEditType.SKUIdentityChanged:
                     lineitemMaster.SKUIdentifier = (string)newData.NewData;

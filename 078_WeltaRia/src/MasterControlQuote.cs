@@ -69,7 +69,8 @@ namespace WeltaRia
         public event LineItemCancelledStatusChange ChangeLineItemCancelledStatus;
         public event OnOpenAssessmentForm OpenAssessmentForm;
         public event OnOpenMyBuildForm OpenMyBuildForm;
-        public event OnQuoteSetDirtyHandler QuoteSetDirty;
+        // Static as in MasterControl and QuoteHeaderControl: 009's Form1 subscribes to it on the class.
+        public static event OnQuoteSetDirtyHandler QuoteSetDirty;
         public DisplayReturnFormCallbackDelegate DisplayReturnFormCallback;
 
         #region Performance Data Methods

@@ -11,6 +11,17 @@ namespace ZALDETIA.CommonLibrary.Brands
             return Find(b => b.BrandID == brandID);
         }
 
+        /// <summary>
+        /// Keeps only the brands whose IDs are in the list (a user's allowed brands); a null list means no brand
+        /// permissions are assigned and keeps them all, as clsQuotation.LockLinesWithDisallowedBrands reads it.
+        /// </summary>
+        public void FilterBrands(List<int> brandIDs)
+        {
+            if (brandIDs == null)
+                return;
+            RemoveAll(b => !brandIDs.Contains(b.BrandID));
+        }
+
         /// <summary>The brands as XML (their public properties), as a serialized configurator takes them.</summary>
         public string GetSerialization()
         {
