@@ -1378,7 +1378,7 @@ namespace WeltaRia
             if (quote.clientinfo != null && quote.clientinfo.ClientID != Guid.Empty)
             {
                 bool bContactCanHavePaymentTerms = false;
-                this.m_oMasterControl[quote.QuotationID].Customer_Set(quote.clientinfo, false, ref bContactCanHavePaymentTerms);
+                this.m_oMasterControl[quote.QuotationID].Customer_Set(quote.clientinfo, false, out bContactCanHavePaymentTerms);
             }
         }
 

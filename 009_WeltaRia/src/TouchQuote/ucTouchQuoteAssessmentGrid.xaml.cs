@@ -2268,7 +2268,7 @@ namespace WeltaRia.TouchQuote
 							if (bInitialSingleLine)
 							{
 								bLineChanged = LineLevelInstallationsControl.ApplyLineLevelInstall(oLI, oLIM, this.CurrentQuote,
-									this.HostForm.AppObject, oConfigureLLI.GetSelections(), false, ref AnythingChanged);
+									this.HostForm.AppObject, oConfigureLLI.GetSelections(), false, out AnythingChanged);
 							}
 							else
 							{

@@ -80,6 +80,7 @@ namespace ZALDETIA.Contacts
         public bool ClientsVisible { get; set; }
         public bool PreferencesVisible { get; set; }
 
+        public ContactFieldsPanel GeneralControl { get { return m_oGeneral; } }
         public Control BillingControl { get { return m_oBilling; } }
         public ContactFieldsPanel JobInfoControl { get { return m_oJobInfo; } }
         public ShippingAddressPanel ShippingControl { get { return m_oShipping; } }
@@ -92,6 +93,7 @@ namespace ZALDETIA.Contacts
 
         public bool CreateContactCheckVisible { get { return m_chkCreateContact.Visible; } set { m_chkCreateContact.Visible = value; } }
         public bool UseContactDataChecked { get { return m_chkUseContactData.Checked; } set { m_chkUseContactData.Checked = value; } }
+        internal bool CreateContactChecked { get { return m_chkCreateContact.Checked; } set { m_chkCreateContact.Checked = value; } }
 
         public bool ReadOnly
         {
@@ -216,6 +218,9 @@ namespace ZALDETIA.Contacts
             }
         }
 
+        // 009's QuoteControl sets and reads "create contact" on the panel shown; the panels share the control's one check box.
+        public bool CreateContactChecked { get { return m_oOwner.CreateContactChecked; } set { m_oOwner.CreateContactChecked = value; } }
+
         internal string Value(string field)
         {
             TextBox box;
@@ -274,6 +279,10 @@ namespace ZALDETIA.Contacts
         }
 
         public IRegionWrapper CustomCheckBoxRegion { get; set; }
+
+        // 009 hides the shipping tab's check box panel when the general tab shows the check box; the one check box here
+        // sits in the control's button row, so this only keeps the setting.
+        public bool HideCheckBoxPanel { get; set; }
 
         public bool HasShippingAddress()
         {
