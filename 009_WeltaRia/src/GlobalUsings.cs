@@ -13,4 +13,5 @@ global using QuoteManagement = global::ZALDETIA.QuoteManagement;
 global using UserManagement = global::ZALDETIA.UserManagement;
 global using CallOldParadigm = global::ZALDETIA.CallOldParadigm;
 global using CenterpointUI = global::ZALDETIA.CenterpointUI;
+global using PKTesting = global::ZALDETIA.PKTesting;
 global using ParadigmPlus = global::WeltaRia;

@@ -29,5 +29,16 @@ namespace ZALDETIA.CommonLibrary
         {
             return DBFactory.SetCenterpointLocalDBPassword(databasePath, newPassword, out errorMessage);
         }
+
+        /// <summary>
+        /// Compacts the program's local database in place, keeping its password (009 Developer Tools, Optimize Database).
+        /// A provider with no compaction (SQLite) is left as it is. The message is empty when it went well.
+        /// </summary>
+        public static void CompactLocalDB(string databasePath, out string errorMessage)
+        {
+            DataProviderType providerType = DBFactory.GetDataProviderType(databasePath);
+            string password = DBFactory.GetPassword(providerType, databasePath);
+            DBFactory.CompactDatabase(providerType, databasePath, password, password, out errorMessage);
+        }
     }
 }

@@ -251,6 +251,8 @@ namespace ZALDETIA.CommonLibrary
         Warnings,
         // appended for 078 MasterControlQoute (h078b)
         Unknown = 75,
+        // Named by 269 (PK testing: sizing grids).
+        HardStopIgnorableAccessory = 76,
     }
 
     public enum TransactionStatuses

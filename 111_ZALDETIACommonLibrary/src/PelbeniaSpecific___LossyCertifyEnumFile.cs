@@ -701,7 +701,9 @@ namespace ZALDETIA.CommonLibrary
 	{
 		NotSet,
 		Common,
-		Windows
+		Windows,
+		// Named by 269 (PK testing: the BOM paths of a mulled unit's windows and mullion types).
+		WindowIndex, MullenTypeIndex
 	}
 
 	public enum NFRCCacheResults
@@ -1218,7 +1220,9 @@ namespace ZALDETIA.CommonLibrary
 		/// <summary>
 		/// Product can NOT continue on after the error occurs.
 		/// </summary>
-		FatalError
+		FatalError,
+		// Named by 269 (PK testing: the PK conversion message levels it counts and reports).
+		MinorNote, FullLog, Medium
 	}
 
 	public enum PKDLLTypes
@@ -1343,7 +1347,9 @@ namespace ZALDETIA.CommonLibrary
 	{
 		Basic = 0,
 		SizeGrid = 1,
-		CustomDimension = 2
+		CustomDimension = 2,
+		// Named by 269 (PK testing).
+		CallSize = 3, CommonTest, CustomFrameSize, Grouped, StandardFrameSize
 	}
 
 	public enum PKTestResultsTypeEnum

@@ -61,6 +61,21 @@ namespace ZALDETIA.CommonLibrary
             }
         }
 
+        /// <summary>Brings the main window of the process with this id to the front; false when it has none (or has exited).</summary>
+        public static bool BringProcessToFront(int processId)
+        {
+            IntPtr hWnd;
+            try
+            {
+                hWnd = System.Diagnostics.Process.GetProcessById(processId).MainWindowHandle;
+            }
+            catch (ArgumentException)
+            {
+                return false;
+            }
+            return hWnd != IntPtr.Zero && SetForegroundWindow(hWnd);
+        }
+
         /// <summary>
         /// Makes the Windows Forms form the owner of the WPF window (it stays in front of the form and closes with it);
         /// a null form leaves the window unowned.

@@ -41,6 +41,8 @@ namespace ZALDETIA.CommonLibrary
         // Named by 078 (CenterpointQuoteControls).
         EZOrder = 30,
         // Named by 009 (WeltaRia.ClientApplication).
-        BrandsPopUpAndSizing = 63
+        BrandsPopUpAndSizing = 63,
+        // Named by 269 (PK testing).
+        PriceRequest = 64, Test = 65, WEBPLUSCONNECT = 66
     }
 }

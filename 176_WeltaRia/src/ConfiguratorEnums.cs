@@ -7,7 +7,10 @@ namespace WeltaRia
         // Named by 006 (generating a BOM in a manufacturer environment).
         Generation = 5,
         // Named by 269 (PK test case generation).
-        PKTesting = 6 }
+        PKTesting = 6,
+        // Named by 214 (centralized product filter rules: the rules list and the rule editor).
+        WCFLocking = 7,
+        Constraints = 8 }
 
     /// <summary>
     /// Normal is 0 and is the default when no code has been set.

@@ -73,7 +73,7 @@ namespace ZALDETIA.AdministrativeUI
         {
             InitializeComponent();
 
-            m_oAppObject = new clsApplicationObject(initialize: true);
+            m_oAppObject = new clsApplicationObject(skipInitialization: false);
             m_oAppObject.AppConfig = appConfig;
             m_oAppObject.RemoteDataAccessSQL = remoteDataAccessSQL;
             m_oAppObject.User = user;
@@ -95,13 +95,13 @@ namespace ZALDETIA.AdministrativeUI
         private void InitData()
         {
             ctrlCGHierarchy.Initialize(m_oAppObject,
-                showInactiveClients: false,
-                showActiveClients: true,
-                showInactiveClientGroupings: false,
-                showActiveClientGroupings: false,
-                includeBrandsColumnInGrid: true,
-                allowBrandFilteringToBeSet: true,
-                true);
+                allClients: false,
+                showCustomGroups: false,
+                showEditClientBtn: false,
+                showApplyAllStoresChkbx: false,
+                showSelectAll: true,
+                showHideUncheckedChkbx: true,
+                showAssignmentColumn: true);
 
             btnClientView.Text = String.Format(Strings.ClientView, m_oAppObject.AppConfig.SystemNameClientSingular.ToTitleCase());
             this.Text = String.Format(Strings.BrandFilteringByClient, m_oAppObject.AppConfig.SystemNameClientSingular.ToTitleCase());
@@ -121,7 +121,7 @@ namespace ZALDETIA.AdministrativeUI
         private void LoadBrands()
         {
             bool user_can_access_all_brands = m_oAppObject.User.ValidateSecurity("CanAssignAllBrands");
-            CPBrandList myBrandsList = m_oAppObject.RemoteDataAccessSQL.GetCPBrands(noDataLocks: true);
+            CPBrandList myBrandsList = m_oAppObject.RemoteDataAccessSQL.GetCPBrands(true);
             var allowedBrandIDs = m_oAppObject.RemoteDataAccessSQL.GetBrandsAllowed(m_oAppObject.AppConfig.BrandFilter, m_oAppObject.User.UserID, null, true);
             // Sorted before filtering, so the combo lists brands by display name.
             myBrandsList.SortByDisplayName();
@@ -262,7 +262,7 @@ namespace ZALDETIA.AdministrativeUI
                     ClientsList clList = new ClientsList();
                     ClientsList listClientsOutOfSyncWithGroups = new ClientsList();
                     ClientGroupingForAdminList cginfoList = new ClientGroupingForAdminList();
-                    m_oAppObject.RemoteDataAccessSQL.GetBrandsToClientsAndGroupings(m_iCurrentBrandID, out clList, out cginfoList, out brandNIID);
+                    m_oAppObject.RemoteDataAccessSQL.GetBrandsToClientsAndGroupings(m_iCurrentBrandID, ref clList, ref cginfoList, ref brandNIID);
                     ctrlCGHierarchy.CurrentHierarchy = null;
                     ctrlCGHierarchy.chkHideChk.Checked = false;
                     // Restores the hierarchy stored with the brand; with none stored, the first

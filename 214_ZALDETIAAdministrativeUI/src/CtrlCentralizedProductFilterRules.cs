@@ -1032,7 +1032,7 @@ namespace ZALDETIA.AdministrativeUI
 					oImportRule.RuleID = -1;
 
 					//check for import issues.
-					if (oImportRule.ActionType == CentralizedProductFilteringActions.NoAction) {
+					if (oImportRule.ActionType == CentralizedProductFilteringActions.none) {
 						// An InvalidImportDataException here stops the loop. By then the existing
 						// rules were already deleted and the rules earlier in the file already
 						// saved.
@@ -1057,7 +1057,7 @@ namespace ZALDETIA.AdministrativeUI
 					};
 
 					//save new rule
-					m_oAppObject.RemoteDataAccessSQL.SaveCentralizedProductFilterRule(oImportRule, oImportAttrRule, oSelectedBrand.BrandID, ref iRuleOrder);
+					m_oAppObject.RemoteDataAccessSQL.SaveCentralizedProductFilterRule(oImportRule, oImportAttrRule, oSelectedBrand.BrandID, out iRuleOrder);
 					// The grid is rebuilt from the database after each saved rule, so the
 					// zero-order renumbering in ReloadRules can run partway through the import.
 					ReloadRules(null);
@@ -1139,7 +1139,7 @@ namespace ZALDETIA.AdministrativeUI
 		  // When none matches, m_oCNP keeps whatever an earlier check assigned to it.
 		  if(oConfigStruct != null) {
 			 m_oCNP = new CallConfigurator(oConfigStruct, m_oAppObject, null, null);
-			 m_oCNP.DataAccessMode = ParadigmPlus.ConfiguratorDataAccessModes.WCFLocking;
+			 m_oCNP.DataAccessMode = WeltaRia.ConfiguratorDataAccessModes.WCFLocking;
 			 m_oCNP.RespectBrandVersionFilteringRule = false;
 			 m_oCNP.CenterPointOverridePath = m_sOverridePath;
 			}
@@ -1252,19 +1252,19 @@ namespace ZALDETIA.AdministrativeUI
 							bIsValidRule = ValidateGuidRule(oRule, oQuestionList, oAnswerList, bIsWrappingAnswerLevel, iBrandID);
 						}
 						break;
-					case LinkedObjectsForProductGroups.WindowSetQuestion:
+					case LinkedObjectsForProductGroups.WindowsetQuestion:
 					case LinkedObjectsForProductGroups.WindowSetAnswer:
 						//There's only one level of question, so set it as such (cache it)
 
 						bIsAnswerLevel = oRule.TargetType == LinkedObjectsForProductGroups.WindowSetAnswer;
 
-						if (!dictGuidsByLinkType.ContainsKey(LinkedObjectsForProductGroups.WindowSetQuestion)) {
+						if (!dictGuidsByLinkType.ContainsKey(LinkedObjectsForProductGroups.WindowsetQuestion)) {
 							oQuestionList = m_oCNP.GetWindowsetQuestionsForBrand(iBrandID);
 							if (oQuestionList != null && oQuestionList.Count > 0) {
-								dictGuidsByLinkType.Add(LinkedObjectsForProductGroups.WindowSetQuestion, oQuestionList);
+								dictGuidsByLinkType.Add(LinkedObjectsForProductGroups.WindowsetQuestion, oQuestionList);
 							}
 						}
-						oQuestionList = dictGuidsByLinkType.ContainsKey(LinkedObjectsForProductGroups.WindowSetQuestion) ? dictGuidsByLinkType[LinkedObjectsForProductGroups.WindowSetQuestion] : null;
+						oQuestionList = dictGuidsByLinkType.ContainsKey(LinkedObjectsForProductGroups.WindowsetQuestion) ? dictGuidsByLinkType[LinkedObjectsForProductGroups.WindowsetQuestion] : null;
 
 						//If there is an Answer Level in the rule check for associated AnswerList (cache it as well)
 						//CommonLibrary will remember nulls so if the AnswerGroupID doesn't exists it won't ccall the server again
@@ -1464,7 +1464,7 @@ namespace ZALDETIA.AdministrativeUI
 								oSeries in ZALDETIA.CommonLibrary.EnumHelpers.CreateFromEnumerable<SeriesWindowSetInfoList, SeriesWindowSetInfo>(m_oCNP.GetSeriesForBrand(iBrandID).ActiveSeries)
 							                                                                                      select
 								                                                                                      new NameID() {
-								                                                                                      	ID = oSeries.iSeriesID, Name = oSeries.sSeriesName
+								                                                                                      	ID = oSeries.iSeriesID, Name = oSeries.sSeriesDisplayName
 								                                                                                      });
 
 							if (oQuestionListInt != null && oQuestionListInt.Count > 0) {
@@ -1488,7 +1488,7 @@ namespace ZALDETIA.AdministrativeUI
 									in oWS
 									select
 										new NameID() {
-											ID = oItem.iSeriesID, Name = oItem.sSeriesName
+											ID = oItem.iSeriesID, Name = oItem.sSeriesDisplayName
 										});
 
 								if (oNids != null  && oNids.Count > 0) {

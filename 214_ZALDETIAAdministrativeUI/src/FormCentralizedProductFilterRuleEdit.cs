@@ -65,11 +65,11 @@ namespace ZALDETIA.AdministrativeUI
             RuleForAdmin = null;
 
             ConfiguratorStruct oPlatformConfigurator = null;
-            // The first configurator of the Platform type is used. If there is none, m_oCNP stays
+            // The first configurator of the window and door type (0) is used. If there is none, m_oCNP stays
             // null and every catalog handler does nothing.
             foreach (ConfiguratorStruct oConfigurator in AppObject.RemoteDataAccessSQL.GetAllConfigurators())
             {
-                if (oConfigurator.ConfiguratorType == ConfigurationTypes.Platform)
+                if (oConfigurator.ConfiguratorType == (int)ConfiguratorTypes.WindowAndDoor)
                 {
                     oPlatformConfigurator = oConfigurator;
                     break;
@@ -398,7 +398,7 @@ namespace ZALDETIA.AdministrativeUI
             }
 
             //action
-            if (oRuleToUse.ActionType == CentralizedProductFilteringActions.Show)
+            if (oRuleToUse.ActionType == CentralizedProductFilteringActions.show)
                 rdbShow.Checked = true;
             else
                 rdbHide.Checked = true;
@@ -653,11 +653,11 @@ namespace ZALDETIA.AdministrativeUI
                 // equal are kept once, and the list is sorted by series name.
                 foreach (var oSeriesWindowSetInfo in EnumHelpers.CreateFromEnumerable<SeriesWindowSetInfoList, SeriesWindowSetInfo>(
                                  lSeriesWindowSetInfo.ActiveSeries.Where(oItem => oItem != null).Distinct(new SeriesWindowSetInfoComparer()))
-                             .OrderBy(oItem => oItem.sSeriesName).ToList())
+                             .OrderBy(oItem => oItem.sSeriesDisplayName).ToList())
                 {
                     cboSeries.Items.Add(oSeriesWindowSetInfo);
                 }
-                cboSeries.DisplayMember = nameof(SeriesWindowSetInfo.sSeriesName);
+                cboSeries.DisplayMember = nameof(SeriesWindowSetInfo.sSeriesDisplayName);
                 cboSeries.ValueMember = nameof(SeriesWindowSetInfo.iSeriesID);
                 // Nothing is selected at first, so cboSeries_SelectedIndexChanged does not load
                 // window sets until the user picks a series.
@@ -860,7 +860,7 @@ namespace ZALDETIA.AdministrativeUI
             oRule.RuleOrder = m_iRuleOrder;
             // Hide is the designer default, so a rule counts as Show only when that radio is
             // chosen.
-            oRule.ActionType = rdbHide.Checked ? CentralizedProductFilteringActions.Hide : CentralizedProductFilteringActions.Show;
+            oRule.ActionType = rdbHide.Checked ? CentralizedProductFilteringActions.hide : CentralizedProductFilteringActions.show;
             FillProductFilterRuleProperties(oRule, ref sTargetName);
 
             //build condition objects
@@ -891,7 +891,7 @@ namespace ZALDETIA.AdministrativeUI
                 
                 // m_iRuleOrder goes in by reference and comes back with the order the save
                 // assigned, which also reaches RuleForAdmin.
-                RuleForAdmin.RuleID = m_oAppObject.RemoteDataAccessSQL.SaveCentralizedProductFilterRule(oRule, RuleForAdmin, m_iBrandID, ref m_iRuleOrder);
+                RuleForAdmin.RuleID = m_oAppObject.RemoteDataAccessSQL.SaveCentralizedProductFilterRule(oRule, RuleForAdmin, m_iBrandID, out m_iRuleOrder);
                 RuleForAdmin.RuleOrder = m_iRuleOrder;
                 this.Cursor = Cursors.Default;
                 // RuleForAdmin is set only on this path, so a caller sees a non-null rule only
@@ -1201,7 +1201,7 @@ namespace ZALDETIA.AdministrativeUI
                     {
                         oSeriesWindowSetInfo = (SeriesWindowSetInfo)cboSeries.SelectedItem;
                         FillProductFilterRulePropertiesForSeries(oRule, cboSeries.SelectedItem, LinkedObjectsForProductGroups.Series);
-                        sActionDescription = string.Format(AdministrativeUIresources.Strings.HideSeriesQuestion, sActionType, oSeriesWindowSetInfo.sSeriesName);
+                        sActionDescription = string.Format(AdministrativeUIresources.Strings.HideSeriesQuestion, sActionType, oSeriesWindowSetInfo.sSeriesDisplayName);
                     }
                     else
                     {

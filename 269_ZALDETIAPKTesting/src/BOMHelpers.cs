@@ -236,7 +236,7 @@ namespace ZALDETIA.PKTesting
 											MultilevelBom oBOM = new MultilevelBom();
 											oBOM.LoadSerialization(colWin.OuterXml);
 											oBOM.MullWindowGroupIndex = index1;
-											oBOM.BomLevel = MultilevelBomLevelTypes.CommonBom;
+											oBOM.BomLevel = MultilevelBomLevelTypes.Common;
 											// The level and indexes are set before this call and
 											// before the BOM is added to the list.
 											BOMVarianceExceptionHelpers.SetMultilevelBomAssemblyProperties(oBOM);
@@ -257,7 +257,7 @@ namespace ZALDETIA.PKTesting
 												MultilevelBom oBOM = new MultilevelBom();
 												oBOM.LoadSerialization(colouritem.InnerXml);
 												oBOM.MullWindowGroupIndex = index1;
-												oBOM.BomLevel = MultilevelBomLevelTypes.WindowBom;
+												oBOM.BomLevel = MultilevelBomLevelTypes.Windows;
 												oBOM.WindowIndex = index2;
 												BOMVarianceExceptionHelpers.SetMultilevelBomAssemblyProperties(oBOM);
                                                 alBOM.Add(oBOM);

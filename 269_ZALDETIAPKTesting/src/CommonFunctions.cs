@@ -729,7 +729,7 @@ namespace ZALDETIA.PKTesting
             appObject.User.ConfiguratorSecurityXML = appObject.DataAccess.GetUserClientSecurity(clientID);
 
             // Hack for Bolt On PK Stub
-            if (configurator.ConfiguratorType == ConfiguratorTypes.BoltOn || configurator.ConfiguratorType == ConfiguratorTypes.ReplacementParts || configurator.ConfiguratorType == ConfiguratorTypes.StandardProducts)
+            if (configurator.ConfiguratorType == (int)ConfiguratorTypes.BoltOn || configurator.ConfiguratorType == (int)ConfiguratorTypes.ReplacementParts || configurator.ConfiguratorType == (int)ConfiguratorTypes.StandardProducts)
             {
                 clsLineItem oLineitem = new clsLineItem();
                 oLineitem.ProductCode = test.ProductCode;

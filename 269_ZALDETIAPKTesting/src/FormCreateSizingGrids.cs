@@ -203,7 +203,7 @@ namespace ZALDETIA.PKTesting
             // Undefined is never offered, so the combo always yields a real context for btnRun.
             foreach (int value in Enum.GetValues(typeof(WebConfiguratorContext)))
             {
-                if (value != (int)WebConfiguratorContext.Undefined)
+                if (value != (int)WebConfiguratorContext.None)
                 {
                     // Keys are the localized names, so two context values with the same localized
                     // name would make Add throw.

@@ -172,7 +172,7 @@ namespace ZALDETIA.PKTesting
 				// Configurators of type 0 are always offered; the part checklist, config part
 				// checklist and options types are offered only when AllowPartConfigurators is
 				// true.
-				if(oStruct.ConfiguratorType == 0 || (AllowPartConfigurators == true && (oStruct.ConfiguratorType == (int) ConfiguratorStruct.ConfiguratorTypes.PartChecklist || oStruct.ConfiguratorType == (int) ConfiguratorStruct.ConfiguratorTypes.ConfigPartChecklist || oStruct.ConfiguratorType == (int) ConfiguratorStruct.ConfiguratorTypes.Options)))
+				if(oStruct.ConfiguratorType == 0 || (AllowPartConfigurators == true && (oStruct.ConfiguratorType == (int) ConfiguratorTypes.PartChecklist || oStruct.ConfiguratorType == (int) ConfiguratorTypes.ConfigPartChecklist || oStruct.ConfiguratorType == (int) ConfiguratorTypes.Options)))
 				{
 					cboConfigurator.Items.Add(oStruct);
 

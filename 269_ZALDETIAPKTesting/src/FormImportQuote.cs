@@ -193,7 +193,7 @@ namespace ZALDETIA.PKTesting
             BaseAdvancedSearch oSearch = this.GetSearchObject();
             // The search object is cached, so only the QuoteNumber field is overwritten on each
             // call. Other fields keep whatever values they already hold.
-            FieldList fields = oSearch.SearchObject.FieldsList;
+            List<Field> fields = oSearch.SearchObject.FieldsList;
             for (int i = 0; i < fields.Count; i++)
             {
                 Field field = (Field)fields[i];

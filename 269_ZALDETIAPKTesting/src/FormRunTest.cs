@@ -552,7 +552,7 @@ namespace ZALDETIA.PKTesting
 			using (var uTDialog = new UnitTestProcess(Icon, selectedTests, testClass, testClass.ConfiguratorType,
 			                                          m_oAppObject, testClass.MarkupDate, testClass.MarkupDate2,
 			                                          testClass.PriceDate, testClass.PriceDate2,
-			                                          PricingVersions.Production,
+			                                          PricingVersions.Live,
 			                                          testClass.Quote, testClass.ConfiguratorClass,
 			                                          m_oSessionInformation, saveTestCaseResults,
 			                                          m_oProgrammingPoints, cfgContext))

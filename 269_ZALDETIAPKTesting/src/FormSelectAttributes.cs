@@ -135,8 +135,8 @@ namespace ZALDETIA.PKTesting
                      // the first entry other than "All Answers" wins, and the rest are left for
                      // the pass after the loop, which drops them.
                      if (m_bAllowMultipleSelections &&
-                         (question.QuestionType == ZALDETIA.CommonLibrary.QuestionTypes.C ||
-                          question.QuestionType == ZALDETIA.CommonLibrary.QuestionTypes.M))
+                         (question.QuestionType == WeltaRia.QuestionTypes.MultiChoiceText ||
+                          question.QuestionType == WeltaRia.QuestionTypes.MultiChoiceNumeric))
                      {
                         selectedMultiAnswer.Add(pref);
                         foundSelectedAnswer = true;
@@ -170,10 +170,10 @@ namespace ZALDETIA.PKTesting
                if (question.Visible)
                {
                   cAE = new DorroTo.PropControl.PropAttributeItem(question.ToString(), sDefaultAnswer);
-                  if (question.QuestionType == ZALDETIA.CommonLibrary.QuestionTypes.C ||
-                     question.QuestionType == ZALDETIA.CommonLibrary.QuestionTypes.M)
+                  if (question.QuestionType == WeltaRia.QuestionTypes.MultiChoiceText ||
+                     question.QuestionType == WeltaRia.QuestionTypes.MultiChoiceNumeric)
                   {
-                     cAE.Type = m_bAllowMultipleSelections ? DorroTo.PropControl.PropAttributeType.MultiAnswerComboBox :
+                     cAE.Type = m_bAllowMultipleSelections ? DorroTo.PropControl.PropAttributeType.DropDownCheckBox :
                                                              DorroTo.PropControl.PropAttributeType.ComboBox;
                   }
                   else
@@ -182,7 +182,7 @@ namespace ZALDETIA.PKTesting
                   }
                   cAE.BackGroundColor = question.Color;
                   // add the no change answers to the list
-                  if (!defExists || cAE.Type == DorroTo.PropControl.PropAttributeType.MultiAnswerComboBox)
+                  if (!defExists || cAE.Type == DorroTo.PropControl.PropAttributeType.DropDownCheckBox)
                   {
                      cAE.Values.Add(c_sNoChangeAnswer);
                   }
@@ -206,7 +206,7 @@ namespace ZALDETIA.PKTesting
                         m_oSelectedAttributes.Add(selAttrib);
                      }
                   }
-                  if (cAE.Type == DorroTo.PropControl.PropAttributeType.MultiAnswerComboBox)
+                  if (cAE.Type == DorroTo.PropControl.PropAttributeType.DropDownCheckBox)
                   {
                      cAE.Values.Add(c_sAllAnswers);
                   }
@@ -291,14 +291,14 @@ namespace ZALDETIA.PKTesting
             if (pref.Name == qst.Name && m_oAllAttributes.GroupName == pref.GroupName)
             {
                m_oSelectedAttributes.RemoveAt(i);
-               if (cAE.Type != DorroTo.PropControl.PropAttributeType.MultiAnswerComboBox)
+               if (cAE.Type != DorroTo.PropControl.PropAttributeType.DropDownCheckBox)
                {
                   break;
                }
             }
          }
 
-         if (cAE.Type == DorroTo.PropControl.PropAttributeType.MultiAnswerComboBox)
+         if (cAE.Type == DorroTo.PropControl.PropAttributeType.DropDownCheckBox)
          {
             // The combo text is the comma-joined selection, so "Red, Blue" becomes Red and Blue.
             // Empty pieces are skipped.

@@ -93,7 +93,7 @@ namespace ZALDETIA.PKTesting
                m_oAppObject.AppConfig.ActiveReportsTimeout);
 
             // The viewer is modal over this dialog, so OK is set only after it closes.
-            using (frmReportViewer frmReport = new frmReportViewer(this.Icon, oReportWrapper))
+            using (WeltaRia.frmGenericReportViewer frmReport = new WeltaRia.frmGenericReportViewer(GetType(), this.Icon, oReportWrapper))
             {
                frmReport.ShowDialog(this);
             }

@@ -438,7 +438,7 @@ namespace ZALDETIA.PKTesting
                     xmlWriter.WriteEndElement();
                 }
 
-                if (ClientResult.PKConverionErrorDictionary.ContainsKey(PKConversionErrorLevels.ConversionError) && ClientResult.PKConverionErrorDictionary[PKConversionErrorLevels.ConversionError].Count > 0)
+                if (ClientResult.PKConverionErrorDictionary.ContainsKey(PKConversionErrorLevels.FatalError) && ClientResult.PKConverionErrorDictionary[PKConversionErrorLevels.FatalError].Count > 0)
                 {
                     pkConversionErrorsDictionary = ClientResult.PKConverionErrorDictionary;
                 }
@@ -446,11 +446,11 @@ namespace ZALDETIA.PKTesting
                 {
                     pkConversionErrorsDictionary = BaseResult.PKConverionErrorDictionary;
                 }
-                if (pkConversionErrorsDictionary.ContainsKey(PKConversionErrorLevels.ConversionError) && pkConversionErrorsDictionary[PKConversionErrorLevels.ConversionError].Count > 0)
+                if (pkConversionErrorsDictionary.ContainsKey(PKConversionErrorLevels.FatalError) && pkConversionErrorsDictionary[PKConversionErrorLevels.FatalError].Count > 0)
                 {
                     hasMessages = true;
                     xmlWriter.WriteStartElement("PKConversionErrors");
-                    foreach (string pkConversionError in pkConversionErrorsDictionary[PKConversionErrorLevels.ConversionError])
+                    foreach (string pkConversionError in pkConversionErrorsDictionary[PKConversionErrorLevels.FatalError])
                     {
                         xmlWriter.WriteStartElement("Error");
                         xmlWriter.WriteString(pkConversionError);
@@ -1672,9 +1672,9 @@ namespace ZALDETIA.PKTesting
             resultData.PKConversionErrorsCount = 0;
             if (!updateSuccessful)
             {
-                resultMessageDictionary = MessageCount(sPKConversionErrors, ZALDETIA.CommonLibrary.PKConversionErrorLevels.ConversionError);
+                resultMessageDictionary = MessageCount(sPKConversionErrors, ZALDETIA.CommonLibrary.PKConversionErrorLevels.FatalError);
                 resultData.PKConverionErrorDictionary = resultMessageDictionary;
-                if (!resultMessageDictionary.ContainsKey(PKConversionErrorLevels.ConversionError) || resultMessageDictionary[PKConversionErrorLevels.ConversionError].Count == 0)
+                if (!resultMessageDictionary.ContainsKey(PKConversionErrorLevels.FatalError) || resultMessageDictionary[PKConversionErrorLevels.FatalError].Count == 0)
                 {
                     updateSuccessful = true;
                     resultData.PKConversionErrors = sPKConversionErrors;

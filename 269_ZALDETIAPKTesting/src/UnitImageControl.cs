@@ -335,7 +335,7 @@ public class UnitImageControl : System.Windows.Forms.UserControl
         spaceRegion1.AddLine(48, 48, 48, 0);  // right
         spaceRegion1.AddLine(48, 0, 0, 0); // bottom
 
-        spaceRegion1.AddText(10, System.Drawing.Color.Black, "No Drawing Found", "Microsoft Sans Serif", 0, 0, DrawRegion.RegionTextLocation.Left, true);
+        spaceRegion1.AddText(10, System.Drawing.Color.Black, "No Drawing Found", "Microsoft Sans Serif", 0, 0, DrawRegion.RegionTextLocation.CenterLeft, true);
 
         layerContainer1.AddPrime(spaceRegion1);
         primeContainer1.AddLayer(layerContainer1);

@@ -1352,7 +1352,7 @@ namespace ZALDETIA.PKTesting
 
 			// A client's own fatal errors take precedence; otherwise the base run's fatal errors
 			// are reported.
-			if (ClientResult.PKConverionErrorDictionary.ContainsKey(PKConversionErrorLevels.Fatal) && ClientResult.PKConverionErrorDictionary[PKConversionErrorLevels.Fatal].Count > 0)
+			if (ClientResult.PKConverionErrorDictionary.ContainsKey(PKConversionErrorLevels.FatalError) && ClientResult.PKConverionErrorDictionary[PKConversionErrorLevels.FatalError].Count > 0)
 			{
 				errors = ClientResult.PKConverionErrorDictionary;
 			}
@@ -1361,11 +1361,11 @@ namespace ZALDETIA.PKTesting
 				errors = BaseResult.PKConverionErrorDictionary;
 			}
 
-			if (errors.ContainsKey(PKConversionErrorLevels.Fatal) && errors[PKConversionErrorLevels.Fatal].Count > 0)
+			if (errors.ContainsKey(PKConversionErrorLevels.FatalError) && errors[PKConversionErrorLevels.FatalError].Count > 0)
 			{
 				includeMessage = true;
 				w.WriteStartElement("PKConversionErrors");
-				foreach (string sError in errors[PKConversionErrorLevels.Fatal])
+				foreach (string sError in errors[PKConversionErrorLevels.FatalError])
 				{
 					w.WriteStartElement("Error");
 					w.WriteString(sError);
@@ -2498,12 +2498,12 @@ namespace ZALDETIA.PKTesting
 			if (!returnValue)
 			{
 				Dictionary<PKConversionErrorLevels, List<string>> MessageCount;
-				MessageCount = UnitTestProcess.MessageCount(changes, PKConversionErrorLevels.Fatal);
+				MessageCount = UnitTestProcess.MessageCount(changes, PKConversionErrorLevels.FatalError);
 				resultData.PKConverionErrorDictionary = MessageCount;
 
 				//anything fatal is a true error
-				if (!MessageCount.ContainsKey(PKConversionErrorLevels.Fatal) ||
-					MessageCount[PKConversionErrorLevels.Fatal].Count == 0)
+				if (!MessageCount.ContainsKey(PKConversionErrorLevels.FatalError) ||
+					MessageCount[PKConversionErrorLevels.FatalError].Count == 0)
 				{
 					returnValue = true;
 					resultData.PKConversionErrors = changes;
@@ -2943,7 +2943,7 @@ namespace ZALDETIA.PKTesting
 						string temp = Zip.UnZipData(((TagObject)lvwTestResults.SelectedItems[0].Tag).UnitData);
 						if (temp.Length > 0)
 						{
-							formViewError f = new formViewError(temp);
+							WeltaRia.formViewError f = new WeltaRia.formViewError(temp);
 							f.ShowDialog(this);
 						}
 					}
@@ -3043,7 +3043,7 @@ namespace ZALDETIA.PKTesting
 			ZALDETIA.ActiveReports.ActiveReportWrapper oReport = ActiveReportStandardReports.GetPKTestingPKTestReport(documentPath);
 			oReport.RunReport(false);
 
-			using (frmReportViewer oFrm = new frmReportViewer(this.Icon, oReport))
+			using (WeltaRia.frmGenericReportViewer oFrm = new WeltaRia.frmGenericReportViewer(GetType(), this.Icon, oReport))
 			{
 				oFrm.ShowDialog(this);
 			}
@@ -3373,7 +3373,7 @@ namespace ZALDETIA.PKTesting
 					{
 						// Every non-fatal level produces one row per message. Fatal messages go to
 						// GetCSVStringFatalErrors instead.
-						if (kvp.Key != PKConversionErrorLevels.Fatal)
+						if (kvp.Key != PKConversionErrorLevels.FatalError)
 						{
 							foreach (string sMessage in kvp.Value)
 							{
@@ -3413,7 +3413,7 @@ namespace ZALDETIA.PKTesting
 					bAddedRow = false;
 					foreach (KeyValuePair<PKConversionErrorLevels, List<string>> kvp in to.ResultData.PKConverionErrorDictionary)
 					{
-						if (kvp.Key == PKConversionErrorLevels.Fatal)
+						if (kvp.Key == PKConversionErrorLevels.FatalError)
 						{
 							foreach (string sMessage in kvp.Value)
 							{

@@ -15,10 +15,9 @@ namespace WeltaRia.TouchQuote
     public partial class ucTouchQuoteProjectDateType : UserControl
     {
         /// <summary>
-        /// Tag must be set to a ProjectListDateType before this is read, or the unboxing cast
-        /// throws; Initialize reads it to pick the header.
+        /// Kept in Tag (the markup sets it by name); Initialize reads it to pick the header.
         /// </summary>
-        internal ProjectListDateType DateType { get { return (ProjectListDateType)Tag; } }
+        internal ProjectListDateType DateType { get { return (ProjectListDateType)Tag; } set { Tag = value; } }
 
         #region References
 

@@ -1,4 +1,5 @@
 using System.Collections.Generic;
+using System.Linq;
 
 namespace ZALDETIA.CommonLibrary.CentralizedProductFiltering
 {
@@ -15,5 +16,32 @@ namespace ZALDETIA.CommonLibrary.CentralizedProductFiltering
         public string sWindowSetName { get; set; }
     }
 
-    public class SeriesWindowSetInfoList : List<SeriesWindowSetInfo> { }
+    public class SeriesWindowSetInfoList : List<SeriesWindowSetInfo>
+    {
+        /// <summary>The entries whose series is active, in list order.</summary>
+        public IEnumerable<SeriesWindowSetInfo> ActiveSeries
+        {
+            get { return this.Where(oItem => oItem != null && oItem.bActiveSeries); }
+        }
+    }
+
+    /// <summary>
+    /// Treats entries of the same series as equal, so a series is listed once whatever its window sets.
+    /// </summary>
+    public class SeriesWindowSetInfoComparer : IEqualityComparer<SeriesWindowSetInfo>
+    {
+        public bool Equals(SeriesWindowSetInfo x, SeriesWindowSetInfo y)
+        {
+            if (ReferenceEquals(x, y))
+                return true;
+            if (x == null || y == null)
+                return false;
+            return x.iSeriesID == y.iSeriesID;
+        }
+
+        public int GetHashCode(SeriesWindowSetInfo obj)
+        {
+            return obj == null ? 0 : obj.iSeriesID.GetHashCode();
+        }
+    }
 }

@@ -23,6 +23,8 @@ namespace ZALDETIA.CommonLibrary.PKConformanceRules
         PKTest,
         PKTests = PKTest,
         UnitTests = UnitTest,
+        // Named by 269 (PK testing: the pricing comparison run).
+        PricingCompare = 4,
     }
 
     /// <summary>

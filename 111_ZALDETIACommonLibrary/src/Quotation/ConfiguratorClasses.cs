@@ -7,6 +7,8 @@ namespace ZALDETIA.CommonLibrary
         Main = Primary,
         // The configurator's second class (ConfiguratorStruct.SecondaryClassName), as the configurator call loads it.
         Secondary = 1,
-        LocalConfigurator = 2
+        LocalConfigurator = 2,
+        // Named by 269 (PK testing: a test or group's configurator class).
+        Undefined = 3, PKLIM, Configurator_NoPricing, ConfiguratorAssembly, Catalog, Blank
     }
 }

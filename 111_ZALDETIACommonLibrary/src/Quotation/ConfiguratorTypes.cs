@@ -194,5 +194,9 @@ namespace ZALDETIA.CommonLibrary
         BranchCatalog = 479,
         CatalogWindow = 480,
         ThirdPartyManaged = 481,
+        // Named by 269 (PK testing: the configurator types its groups, sizing grids and coverage maps name).
+        Core = 482, Elevations, POWH, Panel, PanelDoor, PanelUnitCurtainwall, ReplacementParts, Sales, StandardProducts, canadianCabinets, swedishCabinets, lineItem, BoltOn, CommercialToolConfigurator,
+        // Named by 269 (FormEditGroup: the part configurator types a group may take; their table numbers are not in the checkout).
+        PartChecklist = 496, ConfigPartChecklist, Options,
     }
 }

@@ -22,10 +22,79 @@ namespace ZALDETIA.CommonLibrary.CentralizedProductFiltering
         public int? ObjectIDInt1 { get; set; }
         public int? ObjectIDInt2 { get; set; }
         public bool AllClients { get; set; }
-        public List<Guid> ClientIds { get; } = new List<Guid>();
-        public List<Guid> ClientGroupingIds { get; } = new List<Guid>();
+        public List<Guid> ClientIds { get; set; } = new List<Guid>();
+        public List<Guid> ClientGroupingIds { get; set; } = new List<Guid>();
         public DateTime EffectiveDate { get; set; } = DateTime.MinValue;
         public DateTime EndDate { get; set; } = DateTime.MaxValue;
+
+        public CentralizedProductFilterRule()
+        {
+        }
+
+        /// <summary>A copy of every setting of the source, with ID lists of its own.</summary>
+        public CentralizedProductFilterRule(CentralizedProductFilterRule source)
+        {
+            RuleID = source.RuleID;
+            RuleOrder = source.RuleOrder;
+            TargetType = source.TargetType;
+            ActionType = source.ActionType;
+            ObjectIDGuid1 = source.ObjectIDGuid1;
+            ObjectIDGuid2 = source.ObjectIDGuid2;
+            ObjectIDInt1 = source.ObjectIDInt1;
+            ObjectIDInt2 = source.ObjectIDInt2;
+            AllClients = source.AllClients;
+            ClientIds = new List<Guid>(source.ClientIds ?? new List<Guid>());
+            ClientGroupingIds = new List<Guid>(source.ClientGroupingIds ?? new List<Guid>());
+            EffectiveDate = source.EffectiveDate;
+            EndDate = source.EndDate;
+        }
+
+        /// <summary>Writes the rule as one Rule element, in the form CentralizedProductFilterRuleSet.GetSerialization gives each rule.</summary>
+        public void GetSerialization(XmlWriter writer)
+        {
+            writer.WriteStartElement("Rule");
+            writer.WriteAttributeString("RuleID", RuleID.ToString(CultureInfo.InvariantCulture));
+            writer.WriteAttributeString("RuleOrder", RuleOrder.ToString(CultureInfo.InvariantCulture));
+            writer.WriteAttributeString("TargetType", ((int)TargetType).ToString(CultureInfo.InvariantCulture));
+            writer.WriteAttributeString("ActionType", ((int)ActionType).ToString(CultureInfo.InvariantCulture));
+            if (ObjectIDGuid1.HasValue) writer.WriteAttributeString("ObjectIDGuid1", ObjectIDGuid1.Value.ToString());
+            if (ObjectIDGuid2.HasValue) writer.WriteAttributeString("ObjectIDGuid2", ObjectIDGuid2.Value.ToString());
+            if (ObjectIDInt1.HasValue) writer.WriteAttributeString("ObjectIDInt1", ObjectIDInt1.Value.ToString(CultureInfo.InvariantCulture));
+            if (ObjectIDInt2.HasValue) writer.WriteAttributeString("ObjectIDInt2", ObjectIDInt2.Value.ToString(CultureInfo.InvariantCulture));
+            writer.WriteAttributeString("AllClients", AllClients ? "1" : "0");
+            writer.WriteAttributeString("EffectiveDate", EffectiveDate.ToString("o", CultureInfo.InvariantCulture));
+            writer.WriteAttributeString("EndDate", EndDate.ToString("o", CultureInfo.InvariantCulture));
+            if (ClientIds != null)
+                foreach (Guid id in ClientIds)
+                    writer.WriteElementString("Client", id.ToString());
+            if (ClientGroupingIds != null)
+                foreach (Guid id in ClientGroupingIds)
+                    writer.WriteElementString("ClientGrouping", id.ToString());
+            writer.WriteEndElement();
+        }
+
+        /// <summary>Reads a Rule element as GetSerialization writes it; other child elements are ignored.</summary>
+        public void LoadSerialization(XmlNode node)
+        {
+            XmlElement e = (XmlElement)node;
+            RuleID = int.Parse(e.GetAttribute("RuleID"), CultureInfo.InvariantCulture);
+            RuleOrder = int.Parse(e.GetAttribute("RuleOrder"), CultureInfo.InvariantCulture);
+            TargetType = (LinkedObjectsForProductGroups)int.Parse(e.GetAttribute("TargetType"), CultureInfo.InvariantCulture);
+            ActionType = (CentralizedProductFilteringActions)int.Parse(e.GetAttribute("ActionType"), CultureInfo.InvariantCulture);
+            ObjectIDGuid1 = e.HasAttribute("ObjectIDGuid1") ? new Guid(e.GetAttribute("ObjectIDGuid1")) : (Guid?)null;
+            ObjectIDGuid2 = e.HasAttribute("ObjectIDGuid2") ? new Guid(e.GetAttribute("ObjectIDGuid2")) : (Guid?)null;
+            ObjectIDInt1 = e.HasAttribute("ObjectIDInt1") ? int.Parse(e.GetAttribute("ObjectIDInt1"), CultureInfo.InvariantCulture) : (int?)null;
+            ObjectIDInt2 = e.HasAttribute("ObjectIDInt2") ? int.Parse(e.GetAttribute("ObjectIDInt2"), CultureInfo.InvariantCulture) : (int?)null;
+            AllClients = e.GetAttribute("AllClients") == "1";
+            EffectiveDate = DateTime.Parse(e.GetAttribute("EffectiveDate"), CultureInfo.InvariantCulture, DateTimeStyles.RoundtripKind);
+            EndDate = DateTime.Parse(e.GetAttribute("EndDate"), CultureInfo.InvariantCulture, DateTimeStyles.RoundtripKind);
+            ClientIds = new List<Guid>();
+            ClientGroupingIds = new List<Guid>();
+            foreach (XmlNode id in e.SelectNodes("Client"))
+                ClientIds.Add(new Guid(id.InnerText));
+            foreach (XmlNode id in e.SelectNodes("ClientGrouping"))
+                ClientGroupingIds.Add(new Guid(id.InnerText));
+        }
 
         /// <summary>The key of the object the rule targets, as the loaders build it.</summary>
         public ProductGroupKey GetKey()
