@@ -749,7 +749,7 @@ namespace CenterpointMain
       internal static bool AutoloaderLockFileCheckShouldStopCP()
       {
 
-         FileInfo oFileInfo = new FileInfo(Process.GetCurrentProcess().MainModule.FileName);
+         FileInfo oFileInfo = new FileInfo(Assembly.GetExecutingAssembly().Location);
 
          if (File.Exists(oFileInfo.DirectoryName + SERVICE_LOCK_FILE))
          {
