@@ -1,9 +1,9 @@
 -- The local database's tables and columns that the local data access's quote, user, security, stock unit, print header, configurator version,
--- licence and A/B test SQL names (SQLite; clsDataAccess creates a missing .db3 file from it). Types: GUID for IDs that the code reads as Guid, INT for
+-- licence, A/B test and dealer vendor SQL names (SQLite; clsDataAccess creates a missing .db3 file from it). Types: GUID for IDs that the code reads as Guid, INT for
 -- the values it reads as Int32, BIT for flags it reads as bool, REAL for prices, DATETIME for dates, TEXT otherwise.
 CREATE TABLE Quotes (
     QuoteID GUID PRIMARY KEY NOT NULL,
-    UserID GUID, ClientID GUID, ContactID GUID, TwoStepCompanyID GUID, ProjectID INT, CurrencyID INT,
+    UserID GUID, ClientID GUID, ContactID GUID, TwoStepCompanyID GUID, ProjectID INT, CurrencyID INT, Locked GUID,
     QuoteName TEXT, ProjectName TEXT, QuoteNumber TEXT, PONumber TEXT, SalesRepCode TEXT, IntegrationID TEXT,
     Opportunity TEXT, Field1 TEXT,
     Status INT, QuoteLocation INT, QuoteType INT, ChildType INT, ErrorStatus INT, FlagStatus INT, Dirty INT,
@@ -29,7 +29,7 @@ CREATE TABLE LineItemMaster (
     HashCodeLineItemNumbers TEXT
 );
 CREATE TABLE Users (
-    UserID GUID PRIMARY KEY NOT NULL, GroupID GUID, UserName TEXT, UserNameEnc TEXT, UserPasswordEnc TEXT, SecurityXML TEXT,
+    UserID GUID PRIMARY KEY NOT NULL, GroupID GUID, EULAVersion INT, UserName TEXT, UserNameEnc TEXT, UserPasswordEnc TEXT, SecurityXML TEXT,
     UserPassword TEXT, UserValidationEnc TEXT, Salt BLOB, HashedPassword BLOB, SecurityLevel INT, Manufacturer INT,
     QuoteHeaderConfig TEXT, Projects TEXT, UserLastUpdated DATETIME, LastServerLogin DATETIME, PasswordExpirationDate DATETIME,
     MinMarkupPct REAL, MaxMarkupPct REAL, MinMarkupAmt REAL, MaxMarkupAmt REAL, TwoStepMarkupAmt REAL, TwoStepMarkupPct REAL,
@@ -101,3 +101,9 @@ CREATE TABLE ABTestDefinitions (
     TestCode TEXT PRIMARY KEY NOT NULL, Status INT, ActionCode TEXT, StartDate DATETIME, EndDate DATETIME, TestDefinition TEXT,
     LastUpdated DATETIME
 );
+CREATE TABLE DealerVendors (ID INT PRIMARY KEY NOT NULL, Name TEXT, VendorType INT, IconComp BLOB, Status INT);
+CREATE TABLE DealerVendorsToUsers (
+    DealerVendorID INT NOT NULL, UserID GUID NOT NULL, UserNameEnc TEXT, UserPasswordEnc TEXT, InstallLocation TEXT,
+    EnableCaching BIT, CachePriority INT, PRIMARY KEY (DealerVendorID, UserID)
+);
+CREATE TABLE DealerVendorProcesses (DealerVendorID INT NOT NULL, StartTime DATETIME, ProcessID INT NOT NULL);

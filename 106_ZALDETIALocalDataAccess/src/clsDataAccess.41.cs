@@ -828,7 +828,7 @@ namespace ZALDETIA.LocalDataAccess
                 string sConnectPath;
                 // The database file is located next to this assembly. If it cannot be found,
                 // nothing is opened.
-                ZALDETIA.CommonLibrary.DataProviderType providerType = DBFactory.GetDataProviderTypeFromDirectory(sFullPath.Substring(0, sFullPath.LastIndexOf('\\')), "centerpoint", out sConnectPath);
+                ZALDETIA.CommonLibrary.DataProviderType providerType = DBFactory.GetDataProviderTypeFromDirectory(Path.GetDirectoryName(sFullPath), "centerpoint", out sConnectPath);
                 if (!String.IsNullOrWhiteSpace(sConnectPath))
                 {
                     // Opens and disposes the connection immediately. Any failure is ignored.

@@ -222,10 +222,9 @@ namespace ZALDETIA.LocalDataAccess
             lock (m_oLockObject)
             {
                 var dbp = DataBasePath.ToLower();
-                // The stored directory is lower-cased and cut at the last backslash. For example,
-                // "C:\Data\Centerpoint.sdf" gives "c:\data". A path with no backslash makes
-                // LastIndexOf return -1, and Substring then throws ArgumentOutOfRangeException.
-                this.m_sDataBasePath = dbp.Substring(0, dbp.LastIndexOf(@"\"));
+                // The stored directory is the lower-cased folder of the database. For example,
+                // "C:\Data\Centerpoint.sdf" gives "c:\data".
+                this.m_sDataBasePath = Path.GetDirectoryName(dbp);
                 if (!ForPKVendor)
                 {
                     var dbDirectory = m_sDataBasePath;

@@ -84,8 +84,8 @@ namespace ZALDETIA.ApplicationConfiguration
                     CenterPointBasePath = sOverRidePath;
                 }
 
-                // The .sdf file takes precedence over the .mdb file. If neither exists, the .sdf
-                // path is still set, so a path is always assigned.
+                // The .sdf file takes precedence over the .mdb file. Otherwise the SQLite file is used,
+                // which the local data access creates on first start when it is missing.
                 if (File.Exists(CenterPointBasePath + "/" + "centerpoint.sdf"))
                 {
                     sLocalUserDatabase = CenterPointBasePath + "/" + "centerpoint.sdf";
@@ -96,7 +96,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 }
                 else
                 {
-                    sLocalUserDatabase = CenterPointBasePath + "/" + "centerpoint.sdf";
+                    sLocalUserDatabase = CenterPointBasePath + "/" + "centerpoint.db3";
                 }
 
                 // The marker file only needs to exist; its contents are not read.
@@ -134,7 +134,7 @@ namespace ZALDETIA.ApplicationConfiguration
                 }
                 else
                 {
-                    sLocalUserDatabase = sFileName + "/" + "centerpoint.sdf";
+                    sLocalUserDatabase = sFileName + "/" + "centerpoint.db3";
                 }
 
                 DirectoryInfo dirConfigDirectory = new DirectoryInfo(sFileName);

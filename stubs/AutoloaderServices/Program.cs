@@ -1,7 +1,7 @@
 // Stand-in for the update web services (SecureServices.asmx, AutoloaderServices.asmx) that the Autoloader and its
 // library call: a SOAP 1.1 responder on a local address that answers from the files of a server folder.
 //   mono AutoloaderServices.exe http://127.0.0.1:8731/ SERVERFOLDER
-// Served: IsAlive, InitializeVersioning, AuthenticateUserSimple, AuthenticateUserApp (the client's login), IsLoggedInRemotely, GetRequiredDotNetVersions,
+// Served: IsAlive, InitializeVersioning, AuthenticateUserSimple, AuthenticateUserApp (the client's login), IsLoggedInRemotely, GetEULAAcceptedVersion, UpdateEULAVersion, GetRequiredDotNetVersions,
 // CanAutoloaderDownload, GetServerManifestForUser, GetListOfAutoloaderFilesWithVersions, GetApplicationName, and the
 // other calls of a check for updates and of the download of the files that changed. In SERVERFOLDER:
 // users.txt: one "name password" a line, " internal" after it for an internal user; release/: the files of the
@@ -12,7 +12,8 @@
 // CheckDatabaseUpdate.xml, CheckBrandedDatabaseUpdate.xml, CheckSqlToAccessUpdate2.xml: the database updates offered,
 // as those calls return them; installs.xml: the applications to install; a file named "throttled": downloads are
 // throttled; a file named "updating": the server is being updated and allows no downloads. The server keeps no local
-// database password. records.log: what the client reports of its runs, written here.
+// database password. records.log: what the client reports of its runs, and eula.txt:
+// the licence agreement version each user accepted, written here.
 // Each request is logged to stdout; a method it does not serve gets a SOAP fault.
 using System;
 using System.Collections.Generic;
@@ -135,6 +136,12 @@ namespace AutoloaderServices
                     oFile.CopyTo(oZip);
                 return new object[] { oZipped.ToArray(), "FileZipType", 2 }; } },
             { "GetRequiredDotNetVersions", a => new object[] { "Success", "VersionData", ServerData("DotNetVersions.xml", "<DotNetVersionDataList />") } },
+            // The licence agreement's version each user accepted (the user management service): eula.txt, "userid version" a line.
+            { "GetEULAAcceptedVersion", a => new object[] { "Success", "acceptedVersion", Lines("eula.txt").Select(l => l.Split(' '))
+                .Where(p => new Guid(p[0]) == new Guid(a["userID"])).Select(p => int.Parse(p[1])).LastOrDefault() } },
+            { "UpdateEULAVersion", a => {
+                File.AppendAllText(Path.Combine(s_sFolder, "eula.txt"), new Guid(a["userID"]) + " " + a["acceptedVersion"] + Environment.NewLine);
+                return new object[] { "Success" }; } },
         };
 
         static Program()

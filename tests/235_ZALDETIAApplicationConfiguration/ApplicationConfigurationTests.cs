@@ -31,7 +31,7 @@ namespace Suite.Tests
             Assert.Equal(7, config.MaxMyFavorites);
             Assert.Equal(ControlStateEnum.ShownByAdmin, config.SoldToTabShowName);
             Assert.False(config.UploadCustomerPricing);
-            Assert.Equal(Path.Combine(m_sDir, "centerpoint.sdf"), config.LocalCenterPointDatabase);
+            Assert.Equal(Path.Combine(m_sDir, "centerpoint.db3"), config.LocalCenterPointDatabase);
         }
 
         [Fact]

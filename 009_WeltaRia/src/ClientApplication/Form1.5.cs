@@ -625,6 +625,8 @@ namespace WeltaRia.ClientApplication
             m_oQuoteBusinessLogic.ValidateSubmit += m_oQuoteControl.ValidateSubmit;
             m_oQuoteBusinessLogic.ShowOrderValidationError += ShowOrderValidationError;
 
+            // The session's vendors (log off and close dispose them); the tools menu lists them.
+            SetVendorList(AppObject);
             BuildMenus(IsFirstLogin);
 
             // The monitors are made again for each session (logging off stops them); their notices reach this form
