@@ -1,5 +1,5 @@
 -- The local database's tables and columns that the local data access's quote, user, security, stock unit, print header, configurator version,
--- licence, A/B test and dealer vendor SQL names (SQLite; clsDataAccess creates a missing .db3 file from it). Types: GUID for IDs that the code reads as Guid, INT for
+-- licence, A/B test, dealer vendor and view SQL names (SQLite; clsDataAccess creates a missing .db3 file from it). Types: GUID for IDs that the code reads as Guid, INT for
 -- the values it reads as Int32, BIT for flags it reads as bool, REAL for prices, DATETIME for dates, TEXT otherwise.
 CREATE TABLE Quotes (
     QuoteID GUID PRIMARY KEY NOT NULL,
@@ -107,3 +107,6 @@ CREATE TABLE DealerVendorsToUsers (
     EnableCaching BIT, CachePriority INT, PRIMARY KEY (DealerVendorID, UserID)
 );
 CREATE TABLE DealerVendorProcesses (DealerVendorID INT NOT NULL, StartTime DATETIME, ProcessID INT NOT NULL);
+CREATE TABLE CenterpointView (
+    ViewID INT PRIMARY KEY NOT NULL, Name TEXT, Description TEXT, Type INT, IsDefault BIT, GroupChildren BIT, DefinitionXML TEXT
+);

@@ -736,6 +736,10 @@ namespace CenterpointMain
                   AProgrammingPoints ProgrammingPoints, Icon ApplicationIcon, LoginState SplashScreenLoginResult,
                   DateTime retailLoginStartTime, TimeSpan ProgrammingPointLogicTime)
       {
+         // As for TouchQuote: a dealer works on the local data (a manufacturer's is the remote SQL one, set at login).
+         if(!AppObject.User.Manufacturer)
+            AppObject.DataAccess = AppObject.LocalDataAccess;
+
          Form1 oForm1 = new Form1(AppPath, AppObject, ProgrammingPoints, ApplicationIcon, SplashScreenLoginResult,
             m_bIsColdStartHelper, retailLoginStartTime, ProgrammingPointLogicTime);
          Application.Run(oForm1);
