@@ -1,17 +1,14 @@
 // Stand-in for WPF's PresentationCore (a renderer, not had under Mono): the image classes that the application object's
 // line item image cache (005 LineItemAndLineItemMasterImagesList) holds, so the quote control and the main window that
-// create it load. An image keeps its source and its frozen state; nothing is decoded or drawn.
+// create it load. An image keeps its source; nothing is decoded, frozen or drawn.
 using System;
 
 namespace System.Windows.Media
 {
     public abstract class ImageSource
     {
-        public bool IsFrozen { get; private set; }
-
         public void Freeze()
         {
-            IsFrozen = true;
         }
     }
 }
