@@ -3,8 +3,6 @@ using System.Diagnostics;
 using System.IO;
 using System.Reflection;
 using System.Resources;
-using System.Security.Cryptography;
-using System.Text;
 using Xunit;
 
 namespace Suite.Tests
@@ -13,8 +11,7 @@ namespace Suite.Tests
     {
         /// <summary>
         /// An installation as the README starts it: the built bin/ (programs, libraries, settings) copied to a new folder,
-        /// its site settings pointed at the sign-in stand-in on a free port of this machine, which knows one dealer who has
-        /// accepted the current licence agreement.
+        /// its site settings pointed at the sign-in stand-in on a free port of this machine, which knows one dealer.
         /// </summary>
         private static string MakeInstallation(out Process server)
         {
@@ -29,8 +26,6 @@ namespace Suite.Tests
             string serverFolder = Path.Combine(folder, "server");
             Directory.CreateDirectory(serverFolder);
             File.WriteAllText(Path.Combine(serverFolder, "users.txt"), "dealer s3cret\n");
-            Guid dealer = new Guid(MD5.Create().ComputeHash(Encoding.UTF8.GetBytes("dealer")));
-            File.WriteAllText(Path.Combine(serverFolder, "eula.txt"), dealer + " 1\n");
             var port = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
             port.Start();
             string address = "http://127.0.0.1:" + ((System.Net.IPEndPoint)port.LocalEndpoint).Port + "/";
@@ -44,9 +39,29 @@ namespace Suite.Tests
             return folder;
         }
 
-        /// <summary>Starts SeldaVex.exe and waits until a window of the display shows the text; false if none does in time.</summary>
+        private static void Run(string program, string arguments, out string output)
+        {
+            using (var run = Process.Start(new ProcessStartInfo(program, arguments) { UseShellExecute = false, RedirectStandardOutput = true }))
+            {
+                output = run.StandardOutput.ReadToEnd();
+                run.WaitForExit();
+            }
+        }
+
+        /// <summary>Clicks the window of the display whose name is the text.</summary>
+        private static void Click(string text)
+        {
+            Run("xdotool", "search --name \"^" + text + "$\"", out string windows);
+            Run("xdotool", "mousemove --window " + windows.Split('\n')[0] + " 5 8 click 1", out _);
+        }
+
+        /// <summary>
+        /// Starts SeldaVex.exe and waits until a window of the display shows the text; false if none does in time. When the
+        /// licence agreement shows, the user agrees to it and accepts it.
+        /// </summary>
         private static bool StartAndWaitForWindow(string folder, string arguments, string text)
         {
+            var agreement = new ResourceManager("WeltaRia.ClientApplication.FormEULA", typeof(WeltaRia.ClientApplication.Form1).Assembly);
             var start = new ProcessStartInfo("mono", "SeldaVex.exe " + arguments) { WorkingDirectory = folder, UseShellExecute = false };
             start.EnvironmentVariables["MONO_IOMAP"] = "all";
             using (Process program = Process.Start(start))
@@ -55,11 +70,14 @@ namespace Suite.Tests
                 {
                     for (DateTime end = DateTime.Now.AddMinutes(3); DateTime.Now < end && !program.HasExited; System.Threading.Thread.Sleep(2000))
                     {
-                        var tree = Process.Start(new ProcessStartInfo("xwininfo", "-root -tree") { UseShellExecute = false, RedirectStandardOutput = true });
-                        string windows = tree.StandardOutput.ReadToEnd();
-                        tree.WaitForExit();
+                        Run("xwininfo", "-root -tree", out string windows);
                         if (windows.Contains("\"" + text + "\""))
                             return true;
+                        if (windows.Contains("\"" + agreement.GetString("btnAccept.Text") + "\""))
+                        {
+                            Click(agreement.GetString("radAgree.Text"));
+                            Click(agreement.GetString("btnAccept.Text"));
+                        }
                     }
                     return false;
                 }
@@ -72,8 +90,8 @@ namespace Suite.Tests
         }
 
         // The user and password given on the command line go through the program's own login (clsAuthenticate against
-        // the sign-in stand-in), its local database is made on first start, and the main window opens with its quotes'
-        // start page.
+        // the sign-in stand-in), its local database is made on first start, the user accepts the licence agreement, and
+        // the main window opens with its quotes' start page.
         [Fact]
         public void ADealerLogsInAndTheMainWindowOpens()
         {
@@ -82,6 +100,7 @@ namespace Suite.Tests
             {
                 Assert.True(StartAndWaitForWindow(folder, "dealer s3cret runcenterpoint", WeltaRia.CenterpointResources.Strings.StartPageTabName));
                 Assert.True(File.Exists(Path.Combine(folder, "centerpoint.db3")));
+                Assert.True(File.Exists(Path.Combine(folder, "server", "eula.txt")));
             }
             finally
             {
