@@ -1,7 +1,9 @@
 Imports DorroTo.RenderControl.Primes
+Imports System.Runtime.CompilerServices
 
 Module Extensions
 
+    <Extension()>
     Public Function TryGetValue(ByVal params As ParametricItemList, ByVal name As String, ByVal defaultVal As Object) As Object
         Dim pi As ParametricItem = params.Item(name)
         If pi IsNot Nothing Then
@@ -17,6 +19,7 @@ Module Extensions
         Return defaultVal
     End Function
 
+    <Extension()>
     Public Sub SafeAdd(ByVal al As ArrayList, ByVal layer As LayerContainer)
         ' Layers with no shapes are never added.
         If layer.oPrimes.Count > 0 Then al.Add(layer)

@@ -15,6 +15,9 @@ Imports DorroTo.RenderControl.Primes
 Partial Public Class GP25
     Inherits clsGrillePattern
 
+    ' The bar angles are in radians; degrees times degToRad gives radians.
+    Private Const degToRad As Double = Math.PI / 180
+
 #Region " Private Methods "
 
 #Region "Joinery Methods"

@@ -6,7 +6,7 @@ Imports solrirex.Configurator.Geometry
 Imports solrirex.Configurator
 
 Partial Public Class GP25
-    Inherits WeltaRia.GrillePattern.clsGrillePattern
+    Inherits clsGrillePattern
 
 #Region "Gothic Point Grillebars"
 

@@ -311,7 +311,7 @@ Partial Public Class GP25
             ' The library result is late-bound under Option Strict Off and converted to Boolean.
             ' Without a LibraryObject, RunMethod stays False and the function returns False
             ' without reading any properties.
-            RunMethod = LibraryObject.RunFunction("GetGrillePatternStandardNum", Me, GlassNum)
+            RunMethod = LibraryObject.RunFunction("GetGrillePatternStandardNum", New Object() {Me, GlassNum})
         End If
         If RunMethod Then
             ' ReDim replaces the caller's arrays, because they are passed ByRef, with one-element

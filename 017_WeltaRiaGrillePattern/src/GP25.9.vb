@@ -38,7 +38,7 @@ Partial Public Class GP25
         Dim NumValue As Single
         Dim PrevY As Single
         Dim GapStep As Single
-        Dim RGB As WeltaRia.WindowClasses.GrilleBar
+        Dim RGB As GrilleBar
         Dim HorBars() As Double
         Dim MaxY As Single = 0 'TT001 Defaulted value to zero
 

@@ -277,8 +277,8 @@ Partial Public Class GP13
             ' The position of oGlass in the glass list is passed, not the glass itself.
             ' IndexOf gives -1 when oGlass is not in the list. The library result is converted
             ' to Boolean on return.
-            Return LibraryObject.RunFunction("GetGrillePatternStandardNum", Me,
-                CType(glass, ArrayList).IndexOf(oGlass))
+            Return LibraryObject.RunFunction("GetGrillePatternStandardNum", New Object() {Me,
+                CType(glass, ArrayList).IndexOf(oGlass)})
         End If
     End Function
 

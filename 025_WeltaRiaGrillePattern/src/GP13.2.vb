@@ -1188,14 +1188,14 @@ Partial Public Class GP13
                         ' Horizontal_Away. Any fallback, and total failure, is recorded as the
                         ' same limitation.
                         Try
-                            GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(CornerOffSet), CSng(YCutLengthBar), BarWid, Glass.Direction.Vertical_Away, Glass.Gothic.Regular, oGlass, interiorGlass, internalGlass, JoineryI)
+                            GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(CornerOffSet), CSng(YCutLengthBar), BarWid, WeltaRia.Glass.Direction.Vertical_Away, WeltaRia.Glass.Gothic.Regular, oGlass, interiorGlass, internalGlass, JoineryI)
                         Catch ex1 As Exception
                             Try
-                                GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(CornerOffSet), CSng(YCutLengthBar), BarWid, Glass.Direction.ReverseConsistent, Glass.Gothic.Regular, oGlass, interiorGlass, internalGlass, JoineryI)
+                                GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(CornerOffSet), CSng(YCutLengthBar), BarWid, WeltaRia.Glass.Direction.ReverseConsistent, WeltaRia.Glass.Gothic.Regular, oGlass, interiorGlass, internalGlass, JoineryI)
                                 AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                             Catch ex2 As Exception
                                 Try
-                                    GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(CornerOffSet), CSng(YCutLengthBar), BarWid, Glass.Direction.Horizontal_Away, Glass.Gothic.Regular, oGlass, interiorGlass, internalGlass, JoineryI)
+                                    GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(CornerOffSet), CSng(YCutLengthBar), BarWid, WeltaRia.Glass.Direction.Horizontal_Away, WeltaRia.Glass.Gothic.Regular, oGlass, interiorGlass, internalGlass, JoineryI)
                                     AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                                 Catch ex3 As Exception
                                     AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
@@ -1222,13 +1222,13 @@ Partial Public Class GP13
                 TheHighestValue = -99.0
 
                 If oGlass.Questions.Item("Lower Rectangle Pattern").CurrentStringValue = "Yes" Then
-                    GothicPattern = Glass.Gothic.Lower
-                Else : GothicPattern = Glass.Gothic.Regular
+                    GothicPattern = WeltaRia.Glass.Gothic.Lower
+                Else : GothicPattern = WeltaRia.Glass.Gothic.Regular
                 End If
 
                 ' This reads oGlass.GlassShape, not the remapped local GlassShape.
                 If oGlass.GlassShape = WindowTypes.Rectangle Then
-                    GothicPattern = Glass.Gothic.LeftCircle
+                    GothicPattern = WeltaRia.Glass.Gothic.LeftCircle
                 End If
 
                 If Not IsNothing(lowerBar) Then
@@ -1282,22 +1282,22 @@ Partial Public Class GP13
                                 ' the left and ReverseConsistent on the right. These calls
                                 ' have no fallback.
                                 If i = 0 And JoineryI.CornerGothicValid = True Then
-                                    GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, Glass.Direction.Horizontal_Away, GothicPattern, LowerRadSeg, oGlass, interiorGlass, internalGlass, JoineryI)
+                                    GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, WeltaRia.Glass.Direction.Horizontal_Away, GothicPattern, LowerRadSeg, oGlass, interiorGlass, internalGlass, JoineryI)
                                 ElseIf i = UBound(xLoc) And JoineryI.CornerGothicValid = True Then
-                                    GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, Glass.Direction.ReverseConsistent, GothicPattern, LowerRadSeg, oGlass, _
+                                    GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, WeltaRia.Glass.Direction.ReverseConsistent, GothicPattern, LowerRadSeg, oGlass, _
                                      interiorGlass, internalGlass, JoineryI)
                                 End If
 
                             Else
                                 Try
-                                    GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, Glass.Direction.Vertical_Away, GothicPattern, LowerRadSeg, oGlass, interiorGlass, internalGlass, JoineryI)
+                                    GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, WeltaRia.Glass.Direction.Vertical_Away, GothicPattern, LowerRadSeg, oGlass, interiorGlass, internalGlass, JoineryI)
                                 Catch ex1 As Exception
                                     Try
-                                        GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, Glass.Direction.ReverseConsistent, GothicPattern, LowerRadSeg, oGlass, interiorGlass, internalGlass, JoineryI)
+                                        GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, WeltaRia.Glass.Direction.ReverseConsistent, GothicPattern, LowerRadSeg, oGlass, interiorGlass, internalGlass, JoineryI)
                                         AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                                     Catch ex2 As Exception
                                         Try
-                                            GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, Glass.Direction.Horizontal_Away, GothicPattern, LowerRadSeg, oGlass, interiorGlass, internalGlass, JoineryI)
+                                            GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, WeltaRia.Glass.Direction.Horizontal_Away, GothicPattern, LowerRadSeg, oGlass, interiorGlass, internalGlass, JoineryI)
                                             AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                                         Catch ex3 As Exception
                                             AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
@@ -1313,19 +1313,19 @@ Partial Public Class GP13
                                 Case WindowTypes.Eyebrow, WindowTypes.RoundBottom
 
                                     If i = 0 And JoineryI.CornerGothicValid = True Then
-                                        GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, Glass.Direction.Horizontal_Away, GothicPattern, oGlass, interiorGlass, internalGlass, JoineryI)
+                                        GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, WeltaRia.Glass.Direction.Horizontal_Away, GothicPattern, oGlass, interiorGlass, internalGlass, JoineryI)
                                     ElseIf i = UBound(xLoc) And JoineryI.CornerGothicValid = True Then
-                                        GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, Glass.Direction.ReverseConsistent, GothicPattern, oGlass, interiorGlass, internalGlass, JoineryI)
+                                        GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, WeltaRia.Glass.Direction.ReverseConsistent, GothicPattern, oGlass, interiorGlass, internalGlass, JoineryI)
                                     Else
                                         Try
-                                            GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, Glass.Direction.Vertical_Away, GothicPattern, oGlass, interiorGlass, internalGlass, JoineryI)
+                                            GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, WeltaRia.Glass.Direction.Vertical_Away, GothicPattern, oGlass, interiorGlass, internalGlass, JoineryI)
                                         Catch ex1 As Exception
                                             Try
-                                                GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, Glass.Direction.ReverseConsistent, GothicPattern, oGlass, interiorGlass, internalGlass, JoineryI)
+                                                GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, WeltaRia.Glass.Direction.ReverseConsistent, GothicPattern, oGlass, interiorGlass, internalGlass, JoineryI)
                                                 AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                                             Catch ex2 As Exception
                                                 Try
-                                                    GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, Glass.Direction.Horizontal_Away, GothicPattern, oGlass, interiorGlass, internalGlass, JoineryI)
+                                                    GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, WeltaRia.Glass.Direction.Horizontal_Away, GothicPattern, oGlass, interiorGlass, internalGlass, JoineryI)
                                                     AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                                                 Catch ex3 As Exception
                                                     AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
@@ -1336,14 +1336,14 @@ Partial Public Class GP13
                                 Case Else
                                     ' When glass is gothic top, we want the glass shape.
                                     Try
-                                        GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, Glass.Direction.Vertical_Away, GothicPattern, oGlass, interiorGlass, internalGlass, JoineryI)
+                                        GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, WeltaRia.Glass.Direction.Vertical_Away, GothicPattern, oGlass, interiorGlass, internalGlass, JoineryI)
                                     Catch ex1 As Exception
                                         Try
-                                            GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, Glass.Direction.ReverseConsistent, GothicPattern, oGlass, interiorGlass, internalGlass, JoineryI)
+                                            GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, WeltaRia.Glass.Direction.ReverseConsistent, GothicPattern, oGlass, interiorGlass, internalGlass, JoineryI)
                                             AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                                         Catch ex2 As Exception
                                             Try
-                                                GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, Glass.Direction.Horizontal_Away, GothicPattern, oGlass, interiorGlass, internalGlass, JoineryI)
+                                                GothicBars = GetGothicGrilleBar(CSng(window.StartX + xLoc(i)), CSng(gothicBaseY), CSng(window.StartX + xLoc(i) + MullHorzoffset), gothicBaseY, BarWid, WeltaRia.Glass.Direction.Horizontal_Away, GothicPattern, oGlass, interiorGlass, internalGlass, JoineryI)
                                                 AddPatternLimitation(oGlass, "Could not draw gothic in both directions")
                                             Catch ex3 As Exception
                                                 AddPatternLimitation(oGlass, "Could not draw gothic in both directions")

@@ -4,7 +4,7 @@ Imports WindowClassLibrary
 Imports WindowClassLibrary.Constants
 
 Partial Public Class GP13
-    Inherits WeltaRia.GrillePattern.clsGrillePattern
+    Inherits clsGrillePattern
     ''' <summary>
     ''' Finds the base X and top X of a gothic arch. Cross uses the right arc and builds outward
     ''' from Basex by the distance plus one bar thickness. Otherwise the left arc is used and the

@@ -2,7 +2,7 @@ Option Strict Off
 Option Explicit On
 Imports WeltaRia.CommonLibrary
 Partial Public Class GP13
-    Inherits WeltaRia.CommonLibrary.clsGrillePattern
+    Inherits clsGrillePattern
     Dim JoineryI As JoineryInfo
 
     Public OrigWindowGlassList As GlassList
@@ -50,13 +50,13 @@ Partial Public Class GP13
             Next
             Select Case GlassI.GlassShape
                 ' Bypass frames default to 3 wide with 1 radius bar.
-                Case globals.WindowTypes.window_ByPass_Frame_1Center_2SideHorn, globals.WindowTypes.window_ByPass_Frame_2ndSash_RadiusTL, globals.WindowTypes.window_ByPass_Frame_RadiusTL_RadiusBL, globals.WindowTypes.window_ByPass_Frame_RadiusTR_RadiusBR
+                Case WindowTypes.window_ByPass_Frame_1Center_2SideHorn, WindowTypes.window_ByPass_Frame_2ndSash_RadiusTL, WindowTypes.window_ByPass_Frame_RadiusTL_RadiusBL, WindowTypes.window_ByPass_Frame_RadiusTR_RadiusBR
                     GlassI.Questions("Number Wide").CurrentAnswer = GlassI.Questions("Number Wide").Answers(CStr(3))
                     GlassI.Questions("Number of Radius Bars").CurrentAnswer = GlassI.Questions("Number of Radius Bars").Answers(CStr(1))
-                Case globals.WindowTypes.window_Casement_Frame_Trapezoid
-                Case globals.WindowTypes.window_Casement_Frame_RadiusBL_RadiusBR, globals.WindowTypes.window_Casement_Frame_SplitTop, globals.WindowTypes.window_Vent_Frame_RadiusBL_RadiusBR
-                Case globals.WindowTypes.window_FrenchCasement_Frame_RadiusTL_RadiusTR
-                Case globals.WindowTypes.window_TwoWideFixed_Frame_RadiusTR_RadiusBR
+                Case WindowTypes.window_Casement_Frame_Trapezoid
+                Case WindowTypes.window_Casement_Frame_RadiusBL_RadiusBR, WindowTypes.window_Casement_Frame_SplitTop, WindowTypes.window_Vent_Frame_RadiusBL_RadiusBR
+                Case WindowTypes.window_FrenchCasement_Frame_RadiusTL_RadiusTR
+                Case WindowTypes.window_TwoWideFixed_Frame_RadiusTR_RadiusBR
             End Select
 
             ' Setting Typical and running the change logic happens before the company defaults, so

@@ -15,7 +15,7 @@ Partial Public Class GP13
   ''' GrilleBarSegmentsAirSpace. Each overlay replaces the glass result only when it returns at
   ''' least one segment, so an empty result leaves the oGlass outline in place.
   ''' </summary>
-  Public Function GetLineGrilleBar(ByVal xPoint As Single, ByVal yPoint As Single, ByVal angle As Single, ByVal BarThickness As Single, ByVal startTouch As Object, ByVal endTouch As Object, ByVal oGlass As Glass, ByVal oSurroundGlass As Glass, ByVal oSpacerGlass As Glass, ByRef JoineryType As JoineryInfo) As GrilleBar
+  Public Overloads Function GetLineGrilleBar(ByVal xPoint As Single, ByVal yPoint As Single, ByVal angle As Single, ByVal BarThickness As Single, ByVal startTouch As Object, ByVal endTouch As Object, ByVal oGlass As Glass, ByVal oSurroundGlass As Glass, ByVal oSpacerGlass As Glass, ByRef JoineryType As JoineryInfo) As GrilleBar
     Dim oGB As GrilleBar
     Dim oTemp As GrilleBar
 
@@ -49,7 +49,7 @@ Partial Public Class GP13
 
     ' VB And does not short-circuit, so DrawToCutLength is called even when no internal thickness
     ' is set; keep the right side free of calls that need that thickness.
-    If InternalBarThickness > 0.0 And JoineryType.InternalGrilles.DrawToCutLength() Then
+    If InternalBarThickness > 0.0 And JoineryType.InternalGrilles.DrawToCutLength Then
       If Not oSpacerGlass Is Nothing Then
         ' This first result stands if either touch cannot be used as a GrilleBar.
         oTemp = oSpacerGlass.GetLineGrilleBar(xPoint, yPoint, angle, BarThickness, startTouch, endTouch, InternalBarThickness)
@@ -83,7 +83,7 @@ Partial Public Class GP13
     'we are over riding, drawing internal grilles based on internal frame width. use air space grilles for exterior grilles bar
     'drawing. of course could still use internal grilles if internal/exterior have same bar thickness
     If JoineryType.ExteriorGrilles.DrawGrilleBars Then
-      If JoineryType.ExteriorGrilles.DrawToCutLength() And Not (JoineryType.ExteriorGrilles.Glass Is Nothing) Then
+      If JoineryType.ExteriorGrilles.DrawToCutLength And Not (JoineryType.ExteriorGrilles.Glass Is Nothing) Then
         ' This is the same two-pass pattern as the spacer step, but the neighbours are swapped to
         ' their air space outline.
         oTemp = JoineryType.ExteriorGrilles.Glass.GetLineGrilleBar(xPoint, yPoint, angle, JoineryType.ExteriorGrilles.BarThickness, startTouch, endTouch)
@@ -138,7 +138,7 @@ Partial Public Class GP13
   End If
     End If
 
-    If JoineryType.InternalGrilles.BarThickness > 0.0 And JoineryType.InternalGrilles.DrawToCutLength() Then
+    If JoineryType.InternalGrilles.BarThickness > 0.0 And JoineryType.InternalGrilles.DrawToCutLength Then
       If Not oSpacerGlass Is Nothing Then
         oTemp = oSpacerGlass.GetRadiusGrilleBar(CenterX, CenterY, radius, startAngle, BarThickness, JoineryType.InternalGrilles.BarThickness)
         If oTemp.GrilleBarSegmentsInternal.Count > 0 Then
@@ -150,7 +150,7 @@ Partial Public Class GP13
     'we are over riding, drawing internal grilles based on internal frame width. use air space grilles for exterior grilles bar
     'drawing. of course could still use internal grilles if internal/exterior have same bar thickness
     If JoineryType.ExteriorGrilles.DrawGrilleBars Then
-      If JoineryType.ExteriorGrilles.DrawToCutLength() And Not (JoineryType.ExteriorGrilles.Glass Is Nothing) Then
+      If JoineryType.ExteriorGrilles.DrawToCutLength And Not (JoineryType.ExteriorGrilles.Glass Is Nothing) Then
         oTemp = JoineryType.ExteriorGrilles.Glass.GetRadiusGrilleBar(CenterX, CenterY, radius, startAngle, JoineryType.ExteriorGrilles.BarThickness)
       Else
         oTemp = oGlass.GetRadiusGrilleBar(CenterX, CenterY, radius, startAngle, JoineryType.ExteriorGrilles.BarThickness)
@@ -188,7 +188,7 @@ Partial Public Class GP13
   End If
     End If
 
-    If JoineryType.InternalGrilles.BarThickness > 0.0 And JoineryType.InternalGrilles.DrawToCutLength() Then
+    If JoineryType.InternalGrilles.BarThickness > 0.0 And JoineryType.InternalGrilles.DrawToCutLength Then
       If Not oSpacerGlass Is Nothing Then
         oTemp = oSpacerGlass.GetRadiusGrilleBar(CenterX, CenterY, radius, startAngle, BarThickness, startTouch, touchObject, JoineryType.InternalGrilles.BarThickness)
         Dim rbTouch As New GrilleBar
@@ -212,7 +212,7 @@ Partial Public Class GP13
     'we are over riding, drawing internal grilles based on internal frame width. use air space grilles for exterior grilles bar
     'drawing. of course could still use internal grilles if internal/exterior have same bar thickness
     If JoineryType.ExteriorGrilles.DrawGrilleBars Then
-      If JoineryType.ExteriorGrilles.DrawToCutLength() And Not (JoineryType.ExteriorGrilles.Glass Is Nothing) Then
+      If JoineryType.ExteriorGrilles.DrawToCutLength And Not (JoineryType.ExteriorGrilles.Glass Is Nothing) Then
         oTemp = JoineryType.ExteriorGrilles.Glass.GetRadiusGrilleBar(CenterX, CenterY, radius, startAngle, JoineryType.ExteriorGrilles.BarThickness, startTouch, touchObject)
         Dim rbTouch As New GrilleBar
         Try
@@ -260,7 +260,7 @@ Partial Public Class GP13
   End If
     End If
 
-    If JoineryType.InternalGrilles.BarThickness > 0.0 And JoineryType.InternalGrilles.DrawToCutLength() Then
+    If JoineryType.InternalGrilles.BarThickness > 0.0 And JoineryType.InternalGrilles.DrawToCutLength Then
       If Not oSpacerGlass Is Nothing Then
         oTemp = oSpacerGlass.GetRadiusGrilleBar(CenterX, CenterY, radius, startAngle, BarThickness, startTouch, endTouch, JoineryType.InternalGrilles.BarThickness)
         Dim maxGB As New GrilleBar
@@ -286,7 +286,7 @@ Partial Public Class GP13
     'we are over riding, drawing internal grilles based on internal frame width. use air space grilles for exterior grilles bar
     'drawing. of course could still use internal grilles if internal/exterior have same bar thickness
     If JoineryType.ExteriorGrilles.DrawGrilleBars Then
-      If JoineryType.ExteriorGrilles.DrawToCutLength() And Not (JoineryType.ExteriorGrilles.Glass Is Nothing) Then
+      If JoineryType.ExteriorGrilles.DrawToCutLength And Not (JoineryType.ExteriorGrilles.Glass Is Nothing) Then
         oTemp = JoineryType.ExteriorGrilles.Glass.GetRadiusGrilleBar(CenterX, CenterY, radius, startAngle, JoineryType.ExteriorGrilles.BarThickness, startTouch, endTouch)
         Dim maxGB As New GrilleBar
         Dim minGB As New GrilleBar
@@ -336,7 +336,7 @@ Partial Public Class GP13
   End If
     End If
 
-    If JoineryType.InternalGrilles.BarThickness > 0.0 And JoineryType.InternalGrilles.DrawToCutLength() Then
+    If JoineryType.InternalGrilles.BarThickness > 0.0 And JoineryType.InternalGrilles.DrawToCutLength Then
       If Not oSpacerGlass Is Nothing Then
         oTemp = oSpacerGlass.GetFullCircleGrilleBar(CenterX, CenterY, radius, BarThickness, JoineryType.InternalGrilles.BarThickness)
         If oTemp.GrilleBarSegmentsInternal.Count > 0 Then
@@ -348,7 +348,7 @@ Partial Public Class GP13
     'we are over riding, drawing internal grilles based on internal frame width. use air space grilles for exterior grilles bar
     'drawing. of course could still use internal grilles if internal/exterior have same bar thickness
     If JoineryType.ExteriorGrilles.DrawGrilleBars Then
-      If JoineryType.ExteriorGrilles.DrawToCutLength() And Not (JoineryType.ExteriorGrilles.Glass Is Nothing) Then
+      If JoineryType.ExteriorGrilles.DrawToCutLength And Not (JoineryType.ExteriorGrilles.Glass Is Nothing) Then
         oTemp = JoineryType.ExteriorGrilles.Glass.GetFullCircleGrilleBar(CenterX, CenterY, radius, JoineryType.ExteriorGrilles.BarThickness)
       Else
         oTemp = oGlass.GetFullCircleGrilleBar(CenterX, CenterY, radius, JoineryType.ExteriorGrilles.BarThickness)
@@ -427,7 +427,7 @@ Partial Public Class GP13
   End If
     End If
 
-    If JoineryType.InternalGrilles.BarThickness > 0.0 And JoineryType.InternalGrilles.DrawToCutLength() Then
+    If JoineryType.InternalGrilles.BarThickness > 0.0 And JoineryType.InternalGrilles.DrawToCutLength Then
       If Not oSpacerGlass Is Nothing Then
         oTemp = oSpacerGlass.GetGenericLineGrilleBar(startX, startY, endX, endY, BarThickness, JoineryType.InternalGrilles.BarThickness)
         If oTemp.GrilleBarSegmentsInternal.Count > 0 Then
@@ -439,7 +439,7 @@ Partial Public Class GP13
     'we are over riding, drawing internal grilles based on internal frame width. use air space grilles for exterior grilles bar
     'drawing. of course could still use internal grilles if internal/exterior have same bar thickness
     If JoineryType.ExteriorGrilles.DrawGrilleBars Then
-      If JoineryType.ExteriorGrilles.DrawToCutLength() And Not (JoineryType.ExteriorGrilles.Glass Is Nothing) Then
+      If JoineryType.ExteriorGrilles.DrawToCutLength And Not (JoineryType.ExteriorGrilles.Glass Is Nothing) Then
         oTemp = JoineryType.ExteriorGrilles.Glass.GetGenericLineGrilleBar(startX, startY, endX, endY, JoineryType.ExteriorGrilles.BarThickness)
       Else
         oTemp = oGlass.GetGenericLineGrilleBar(startX, startY, endX, endY, JoineryType.ExteriorGrilles.BarThickness)
@@ -480,7 +480,7 @@ Partial Public Class GP13
   End If
     End If
 
-    If JoineryType.InternalGrilles.BarThickness > 0.0 And JoineryType.InternalGrilles.DrawToCutLength() Then
+    If JoineryType.InternalGrilles.BarThickness > 0.0 And JoineryType.InternalGrilles.DrawToCutLength Then
       If Not oSpacerGlass Is Nothing Then
         oTemp = oSpacerGlass.GetScallopGrilleBar(startX, startY, endX, endY, radius, JoineryType.InternalGrilles.BarThickness)
         ' This is read from GrilleBarSegments for the same reason as the internal outline above.
@@ -493,7 +493,7 @@ Partial Public Class GP13
     ' The exterior outline always goes into GrilleBarSegmentsAirSpace, with the same fallback to
     ' oGlass as the other shapes.
     If JoineryType.ExteriorGrilles.DrawGrilleBars Then
-      If JoineryType.ExteriorGrilles.DrawToCutLength() And Not (JoineryType.ExteriorGrilles.Glass Is Nothing) Then
+      If JoineryType.ExteriorGrilles.DrawToCutLength And Not (JoineryType.ExteriorGrilles.Glass Is Nothing) Then
         oTemp = JoineryType.ExteriorGrilles.Glass.GetScallopGrilleBar(startX, startY, endX, endY, radius, JoineryType.ExteriorGrilles.BarThickness)
       Else
         oTemp = oGlass.GetScallopGrilleBar(startX, startY, endX, endY, radius, JoineryType.ExteriorGrilles.BarThickness)
@@ -512,7 +512,7 @@ Partial Public Class GP13
   ''' </summary>
   Public Function GetGothicGrilleBar(ByVal pointX As Single, ByVal pointY As Single, _
                                      ByVal centerX As Single, ByVal centerY As Single, _
-                                     ByVal barThickness As Single, ByVal dDirection As Direction, ByVal gType As Gothic, _
+                                     ByVal barThickness As Single, ByVal dDirection As Glass.Direction, ByVal gType As Glass.Gothic, _
                                      ByVal oGlass As Glass, ByVal oSurroundGlass As Glass, _
                                      ByVal oSpacerGlass As Glass, ByRef JoineryType As JoineryInfo) As GrilleBarList
 
@@ -557,7 +557,7 @@ Partial Public Class GP13
       End If
     End If
 
-    If JoineryType.InternalGrilles.BarThickness > 0.0 And JoineryType.InternalGrilles.DrawToCutLength() Then
+    If JoineryType.InternalGrilles.BarThickness > 0.0 And JoineryType.InternalGrilles.DrawToCutLength Then
       If Not oSpacerGlass Is Nothing Then
         ' Here the spacer bars are built with the internal thickness as the bar thickness, and no
         ' BarThickness is passed.
@@ -573,7 +573,7 @@ Partial Public Class GP13
     End If
 
     If JoineryType.ExteriorGrilles.DrawGrilleBars Then
-      If JoineryType.ExteriorGrilles.DrawToCutLength() And Not (JoineryType.ExteriorGrilles.Glass Is Nothing) Then
+      If JoineryType.ExteriorGrilles.DrawToCutLength And Not (JoineryType.ExteriorGrilles.Glass Is Nothing) Then
         oTemp = JoineryType.ExteriorGrilles.Glass.GetGothicGrilleBar(pointX, pointY, centerX, centerY, JoineryType.ExteriorGrilles.BarThickness, dDirection, gType)
       Else
         oTemp = oGlass.GetGothicGrilleBar(pointX, pointY, centerX, centerY, JoineryType.ExteriorGrilles.BarThickness, dDirection, gType)

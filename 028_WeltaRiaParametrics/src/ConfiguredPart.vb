@@ -4,7 +4,7 @@ Imports ZALDETIA.DataServices
 Imports System.IO
 Imports System.Drawing
 Public Class ConfiguredPart
-    Inherits WeltaRia.Parametrics.Parametric
+    Inherits WeltaRia.Parametric
 
     Private Enum SashTypeEnum
         Top = 1

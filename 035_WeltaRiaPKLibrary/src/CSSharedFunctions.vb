@@ -18,6 +18,9 @@ Public Class CSSharedFunctions
         MM = 10
         Meters
         Foot = 1
+        ' Members the bill of materials PK library (110, 145, 182) names (appended).
+        [Inch]
+        [Millimeter]
     End Enum
     ''' <summary>
     ''' These values are compared with Window.SeriesID, so they must match the IDs carried by the
@@ -1927,6 +1930,9 @@ Public Class CSSharedFunctions
         Sandblast = 500
         Niagara = 600
 
+        ' Members the bill of materials PK library (110, 145, 182) names (appended).
+        [NA]
+        [Paliflex]
     End Enum
 
     ''' <summary>
@@ -1946,6 +1952,8 @@ Public Class CSSharedFunctions
         TRIPLETHERMO_TEMPERED_lowE = 32
         TRIPLETHERMO_NONTEMPERED_lowE = 33
         UNKNOWN = 9999
+        ' Members the bill of materials PK library (110, 145, 182) names (appended).
+        [NA]
     End Enum
     ''' <summary>
     ''' Encodes the glazing as a two-digit number. The tens digit is 1 for single, 2 for double and
@@ -2286,6 +2294,8 @@ Public Class CSSharedFunctions
         TRIPLETHERMO_GLUECHIP_NONTEMPERED_LowE = IGP_Glass_Type.TRIPLETHERMO_NONTEMPERED_lowE + IGP_Glass_Surcharge.GlueChip
         TRIPLETHERMO_SANDBLAST_TEMPERED_LowE = IGP_Glass_Type.TRIPLETHERMO_TEMPERED_lowE + IGP_Glass_Surcharge.Sandblast
         TRIPLETHERMO_SANDBLAST_NONTEMPERED_LowE = IGP_Glass_Type.TRIPLETHERMO_NONTEMPERED_lowE + IGP_Glass_Surcharge.Sandblast
+        ' Members the bill of materials PK library (110, 145, 182) names (appended).
+        [R300]
     End Enum
     Shared Function GetROBOVER_Glass_Type(ByVal GlazingMethod As String, ByVal GlazingType As String, ByVal Tempering As String, Optional ByVal Energy As String = "") As Robover_Glass_Type
         Dim ReturnValue As Robover_Glass_Type

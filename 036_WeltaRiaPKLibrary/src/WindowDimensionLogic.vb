@@ -988,9 +988,9 @@ Public Class WindowDimensionLogic
 				For Each ow As Window In oWindow.ParentWindowset.Windows
 					If ow IsNot Nothing Then
 						If ow.QuestionGroups(qgUNITTYPE) IsNot Nothing Then
-							Dim qgUnitType As QuestionGroup = ow.QuestionGroups(qgUNITTYPE)
-							If qgUnitType.Questions("Swing Orientation") IsNot Nothing Then
-								Dim sQSwingOrientation As Question = qgUnitType.Questions("Swing Orientation")
+							Dim oQGUnitType As QuestionGroup = ow.QuestionGroups(qgUNITTYPE)
+							If oQGUnitType.Questions("Swing Orientation") IsNot Nothing Then
+								Dim sQSwingOrientation As Question = oQGUnitType.Questions("Swing Orientation")
 								' Any outswing window in the set switches the height addon to the
 								' outswing row, unless the sill is Handicapped.
 								If sQSwingOrientation.CurrentAnswerBackendName = "Outswing" AndAlso _

@@ -88,7 +88,7 @@ Partial Public Class NonCS_DimensionLogic
     ''' True only when the first table has at least one row. Rows in any later table are ignored,
     ''' and a Nothing data set or one with no tables gives False.
     ''' </summary>
-    Public Function DataSetHasRecords(ByVal SourceDataSet As Data.DataSet) As Boolean
+    Public Function DataSetHasRecords(ByVal SourceDataSet As System.Data.DataSet) As Boolean
 
         If Not IsNothing(SourceDataSet) Then
 

@@ -182,7 +182,7 @@ Partial Public Class NonCS_DimensionLogic
             StandardParametricFillWindowsLogic(windowset)
             EnforceSymmetricalRules(windowset)
             BeginTipToTipDimensionLogic(windowset)
-            StandardTipToTipDimensionLogic(windowset, GetTipToTipType(windowset.Dimensions))
+            StandardTipToTipDimensionLogic(windowset, SharedLibrary.GetTipToTipType(windowset.Dimensions))
             ' Mull shaping and the window sync run a second time, after the fill and tip-to-tip
             ' steps that may have changed sizes.
             StandardGeometricMullShapingLogic(windowset)

@@ -50,9 +50,9 @@ Public Class StileRailDoor
         End If
         If m_AL("Top Rail Facing") IsNot Nothing Then
             If m_AL("Top Rail Facing").sb = "Left" Then
-                TopRailFacing = WeltaRia.Parametrics.FacingTypes.Left
+                TopRailFacing = WeltaRia.FacingTypes.Left
             ElseIf m_AL("Top Rail Facing").sb = "Right" Then
-                TopRailFacing = WeltaRia.Parametrics.FacingTypes.Right
+                TopRailFacing = WeltaRia.FacingTypes.Right
             End If
         End If
         'Intermittent Rail Variables
@@ -210,7 +210,7 @@ Public Class StileRailDoor
             ' is the running 1-based index into IStiles over all rows, and it matches the ReDim
             ' Preserve growth above.
             Dim J As Int32
-            For X = 1 To RowPanelWide(I)
+            For X As Int32 = 1 To RowPanelWide(I)
                 TotalWidth += 1
                 If X = 1 Then
                     InterRails(TotalWidth).StartX = StartX + LeftStileWidth

@@ -6,6 +6,19 @@ Public Enum SunroomWallType
     StudioA = 3
     StudioB = 4
     StudioC = 5
+    ' Members the PK libraries name (appended).
+    StudioWallA = 6
+    StudioWallB = 7
+    StudioWallC = 8
+    GableWallA = 9
+    GableWallB = 10
+    GableWallC = 11
+    IsocelesTriangle = 12
+    RightTriangle = 13
+    Trapazoid = 14
+    Gable_Rectangular = 15
+    Rectangular = 16
+    HalfRounded = 17
 End Enum
 
 #End Region
@@ -30,6 +43,10 @@ Public Enum StandardBayProperties
     CenterUnitOpeningHeight
     CenterUnitFrameWidth
     CenterUnitFrameHeight
+    ' Members the PK libraries name (appended).
+    FlankerUnitsFrameWidth = 15
+    FlankerUnitsOpeningWidth = 16
+    FlankerUnitsFrameHeight = 17
 End Enum
 
 ''' <summary>

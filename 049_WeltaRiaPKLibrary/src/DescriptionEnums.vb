@@ -16,6 +16,8 @@ End Enum
 Public Enum LinePointLocation As Integer
     StartPoint = 0
     EndPoint = 1
+    ' Members the PK libraries name (appended).
+    IsPoint1 = 2
 End Enum
 
 ''' <summary>
@@ -29,11 +31,21 @@ Public Enum MullIntersectionActions
     FillWithLongest
     FillWithThroughMull
     None
+    ' Members the PK libraries name (appended).
+    DoNothing = 8
+    UseFromOldMulls_BiggestDimension = 9
+    UseFromOldMulls_Horizontal = 10
+    UseFromOldMulls_OrientationTowardsContin = 11
+    UseFromOldMulls_SmallestDimension = 12
+    UseFromOldMulls_Vertical = 13
 End Enum
 
 Public Enum TopDownDrawingLocations
     Right
     Below
+    ' Members the PK libraries name (appended).
+    Left = 3
+    Top = 4
 End Enum
 
 ''' <summary>
@@ -44,12 +56,40 @@ Public Enum RoundingDirections As Integer
     Nearest = 1
     Up = 2
     Down = 3
+    ' Members the bill of materials PK library (110, 145, 182) names (appended).
+    [Closest]
+    [Off]
+    [RD_1_Up]
+    [RoundUp]
+    [UpOrDown]
+    ' Members the PK libraries name (appended).
+    Normal = 4
+    rdNearest = 5
+    ToEven = 6
+    kRoundClosest = 7
+    RoundNone = 8
+    StraightFiveUp = 9
+    Absolute = 10
+    toCeil = 11
+    OutputFormatted = 12
+    ToNearest = 13
+    UpToNearest = 14
+    CurrentOption = 15
+    RoundToNearest = 16
+    ToIncrement = 17
+    ' Members the PK libraries name (appended).
+    eNORMAL = 18
+    ddNearest = 19
 End Enum
 
 Public Enum DrawingProportionTypes
     Bottom_Frame_Proportion
     Left_Frame_Proportion
     Flanker_Frame_Proportion
+    ' Members the PK libraries name (appended).
+    [Custom] = 4
+    Left_and_Right_Proportion_Settable = 5
+    Non_Divided_Glass_Width = 6
 End Enum
 
 Public Enum VentFrameSizingMethod

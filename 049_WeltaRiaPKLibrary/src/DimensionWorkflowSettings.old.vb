@@ -17,12 +17,57 @@ Public Class DimensionWorkflowSettingsTS
         DoorVendor = 1
         InStore = 2
         InHome = 3
+        ' Members the PK libraries name (appended).
+        CallHeight = 4
+        ' Members the PK libraries name (appended).
+        AnswerByCallSize = 10
+        AnswerByFrameSize = 11
+        AnswerByInstallationSize = 12
+        AssessmentWF = 13
+        Custom_Only_ICE = 14
+        DoorBackend_Sliding = 15
+        DoorBackend_Standard = 16
+        DoorOrderGuideWF = 17
+        ExpressSale = 18
+        FreeFormWorkFlow = 19
+        HardCurtainwall_Fennoro = 20
+        HomeDimensioning = 21
+        In_Store_Entry = 22
+        InsiderView = 23
+        Manufacturer = 24
+        NewCustomer = 25
+        NonDirectional = 26
+        None = 27
+        NoneSelected = 28
+        None_Stub = 29
+        RO = 30
+        Repair = 31
+        Representative = 32
+        SharedDimensions = 33
+        SingleUnit = 34
+        Slab = 35
+        SlabFillWindow = 36
+        Standard = 37
+        StoreDimensioning = 38
+        VariableUnit = 39
+        Vendor = 40
+        VendorApp = 41
+        VendorDimensioning = 42
+        Vendor_Lite = 43
+        Vendor_Specific = 44
     End Enum
 
     Public Enum UnitTypes As Integer
         NotSet = 0
         SlabOnly = 1
         TrackSystem = 2
+        ' Members the PK libraries name (appended).
+        NonHDRH = 6
+        None = 7
+        Section = 8
+        Slab = 9
+        Unit = 10
+        UnitSlabOnly = 11
     End Enum
 
     Public Class QuestionOffsetType

@@ -10,6 +10,9 @@ Public Enum DuplicateRemovalMethod
     ''' </summary>
     Remove_All_Duplicates
     Remove_Duplicate_Groups
+    ' Members the PK libraries name (appended).
+    RemoveAdjacent = 5
+    RemoveNonAdjacent = 6
 End Enum
 
 #End Region

@@ -5,6 +5,9 @@
 Public Enum KeepGrowOptions As Integer
     KeepSize = 0
     GrowSize = 1
+    ' Members the PK libraries name (appended).
+    EnforceGrowSize = 2
+    NoGrowSize = 3
 End Enum
 #End Region
 #Region "Garden Window Parametric Properties Enumerations"
@@ -25,6 +28,15 @@ Public Enum StandardGardenWindowProperties
     TransomCenterUnitFrameHeight
     TransomCenterUnitFrameWidth
     GardenWindowSlope
+    ' Members the PK libraries name (appended).
+    OverallWidth = 12
+    TotalUnitWidth = 13
+    TotalTransomCenterUnitWidth = 14
+    OverallHeight = 15
+    SlantedUnitAndFlankerHeight = 16
+    FlankerUnitWidth = 17
+    CenterUnitFrameHeight = 18
+    FlankerUnitFrameShortSide = 19
 End Enum
 
 #End Region

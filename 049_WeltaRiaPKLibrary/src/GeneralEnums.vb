@@ -16,6 +16,9 @@ Public Enum SwingDirections
     OutSwing = 1
     DualSwing = 2
     NotSpecified = 3
+    ' Members the PK libraries name (appended).
+    [In] = 8
+    Out = 9
 End Enum
 
 #End Region

@@ -9,7 +9,7 @@
 ''' MinCustomId (1000) are reserved for the standard items; custom items must use 1000 or more.
 ''' </summary>
 Public Class LookWindowsetBuildError
-    Inherits ZALDETIA.CommonLibrary.AEnumeration
+    Inherits WeltaRia.AEnumeration
 
 #Region "Standard items"
 
@@ -79,7 +79,7 @@ Public Class LookWindowsetBuildError
         ' VB runs the shared field initializers before this body, so the standard items
         ' already exist when their names are set here. That is why they can pass Nothing as
         ' the name.
-        ZALDETIA.CommonLibrary.AEnumeration.SetNamesToMatchFieldNames(Of LookWindowsetBuildError)()
+        WeltaRia.AEnumeration.SetNamesToMatchFieldNames(Of LookWindowsetBuildError)()
     End Sub
 
     ''' <summary>

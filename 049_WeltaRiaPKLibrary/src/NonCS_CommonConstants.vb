@@ -1330,6 +1330,10 @@ Public Class NonCS_CommonConstants
     Public Enum RatingValidationTypes As Integer
         Limitations = 0
         QAFiltering = 5
+        ' Members the PK libraries name (appended).
+        None = 8
+        ' Members the PK libraries name (appended).
+        QuestionsOnly = 13
     End Enum
     ''' <summary>
     ''' The default validation type is Limitations (0).
@@ -2300,6 +2304,11 @@ Public Class NonCS_CommonConstants
         CombineOnDisplayName = 10
         CombineOnPatternAndBackendName = 15
         CombineOnPatternAndDisplayName = 20
+        ' Members the PK libraries name (appended).
+        Product = 26
+        ProductWithDisplayName = 27
+        UniqueProduct = 28
+        UniqueProductWithDisplayName = 29
     End Enum
 
     ''' <summary>
@@ -2794,6 +2803,12 @@ Public Class NonCS_CommonConstants
         LouverDetail = 45
         Operation = 50
         Text = 60
+        ' Members the PK libraries name (appended).
+        AboveDimensions = 69
+        Base = 70
+        Dimensions3MaxDim = 71
+        LineAboveSash = 72
+        SectionBase = 73
     End Enum
 
 End Class

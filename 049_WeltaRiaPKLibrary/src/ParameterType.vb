@@ -257,6 +257,11 @@ Public Class ParametricParameter
         Unknown = -1
         StringValue = 0
         FloatValue = 1
+        ' Members the PK libraries name (appended).
+        [String] = 2
+        ' Members the PK libraries name (appended).
+        Float = 7
+        FloatType = 8
     End Enum
 
 #Region "New and Value Type Handlers"

@@ -20,6 +20,9 @@ Public Class PointComparer
   Public Enum CompareFirstType As Integer
     X = 0
     Y = 1
+      ' Members the PK libraries name (appended).
+      CompareFirst = 2
+      CompareSecond = 3
   End Enum
 
   Private m_eCompareFirst As CompareFirstType

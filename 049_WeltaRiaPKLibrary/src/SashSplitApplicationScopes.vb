@@ -5,5 +5,10 @@
 Public Enum SashSplitApplicationScopes
     Windowset
     Window
+    ' Members the PK libraries name (appended).
+    AllWindows = 3
+    CustomWindows = 4
+    [Set] = 5
+    Unit = 6
 End Enum
 #End Region

@@ -15,6 +15,10 @@ Public Enum SkyWallStandardProperties
     PitchRise
     PitchRun
     PitchEntry
+    ' Members the PK libraries name (appended).
+    TransomRise = 9
+    TransomRun = 10
+    AngleEntryType = 11
 End Enum
 
 #End Region
@@ -25,9 +29,14 @@ End Enum
 Public Enum SkyWallAngleEntryType
     AngleOfDeflection
     Slope
+    ' Members the PK libraries name (appended).
+    PitchRiseRun = 2
+    AOD = 3
 End Enum
 Public Enum SkyWallJointDrawingType
     NotSpecified
     MergeMiter
+    ' Members the PK libraries name (appended).
+    MergedMiteredJoint = 2
 End Enum
 #End Region

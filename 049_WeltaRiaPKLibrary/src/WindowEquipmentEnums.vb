@@ -25,6 +25,11 @@ Public Enum WindowADPEqualSizingTypes
     Frame
     Glass
     GrilleLite
+    ' Members the PK libraries name (appended).
+    GrilleBarCells = 4
+    PixelUnits = 5
+    ' Members the PK libraries name (appended).
+    MasterAssigned = 12
 End Enum
 
 ''' <summary>
@@ -34,6 +39,8 @@ Public Enum WindowADPProportionalSizingTypes
     NotSet
     Frame
     Glass
+    ' Members the PK libraries name (appended).
+    PixelUnits = 3
 End Enum
 
 Public Enum GrillePatternStandardProperties As Integer
@@ -41,6 +48,8 @@ Public Enum GrillePatternStandardProperties As Integer
     NumberHigh = 1
     RadiusBarCount = 2
     SpokeBarCount = 3
+    ' Members the PK libraries name (appended).
+    RadBarCount = 8
 End Enum
 
 #End Region
@@ -56,6 +65,31 @@ Public Enum Orientation As Integer
     LeftStepHead = 5
     RightStepHead = 6
     OctagonHead = 7
+    ' Members the PK libraries name (appended).
+    Right = 8
+    Left = 9
+    Hook = 10
+    Jack = 11
+    Bottom = 12
+    Interior = 13
+    NotSpecified = 14
+    LeftHead = 15
+    RightHead = 16
+    NA = 17
+    VerticalUp = 18
+    VerticalDown = 19
+    HorizontalRight = 20
+    HorizontalLeft = 21
+    cleftset = 22
+    crightset = 23
+    cfoot = 24
+    chead = 25
+    cradial = 26
+    ctop = 27
+    cpoly = 28
+    Jamb = 29
+    Turnout = 30
+    Headjoin = 31
 End Enum
 
 ''' <summary>
@@ -78,6 +112,8 @@ Public Enum HingeSides
     Left = 0
     Right = 1
     NotSpecified = 2
+    ' Members the PK libraries name (appended).
+    NotSet = 6
 End Enum
 
 Public Enum PanelTypes As Integer
@@ -97,6 +133,8 @@ End Enum
 Public Enum ReasonsForBOMGeneration
     BOM = 0
     Pricing = 1
+    ' Members the bill of materials PK library (110, 145, 182) names (appended).
+    [Production]
 End Enum
 
 ''' <summary>
@@ -108,5 +146,17 @@ Public Enum GeneralShapeTypes As Integer
     Polygon = 2
     Radius = 3
     Special = 4
+    ' Members the PK libraries name (appended).
+    UnitedInch = 5
+    ' Members the PK libraries name (appended).
+    RightTriangle = 6
+    ' Members the PK libraries name (appended).
+    Arch = 14
+    Circular = 15
+    Null = 16
+    Rectangular = 17
+    Roof = 18
+    Tapered_Triangle = 19
+    Triangular = 20
 End Enum
 #End Region

@@ -30,6 +30,7 @@ Public Class QuarterEyebrow
         Dim count As Integer
         Dim dfPurpose As PrimeFill
         Dim sFacing As String
+        Dim sLayer As String
         Dim typDraw, DrewGlass, DrewDO, typLayer, NewUnit As Boolean
         Dim oGlass, oGlass2 As Glass
 
@@ -37,7 +38,7 @@ Public Class QuarterEyebrow
         ' list counts as a new unit, so the Glass objects are added to it once the daylight
         ' opening is drawn.
         If glass Is Nothing Then
-            glass = New WeltaRia.Parametrics.GlassList
+            glass = New WeltaRia.GlassList
             NewUnit = True
         ElseIf glass.Count > 0 Then
             NewUnit = False

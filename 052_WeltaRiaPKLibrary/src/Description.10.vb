@@ -18,7 +18,6 @@ Partial Public Class Description 'PK230.591         '
     ''' <summary>
     ''' Used as the limit for both glass width and glass height.
     ''' </summary>
-    Const NOVATECHGLASSMAXHEIGHT As Single = 82.258             'PK170.591
 #End Region
 
 #End Region

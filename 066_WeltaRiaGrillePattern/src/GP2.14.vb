@@ -25,8 +25,8 @@ Partial Public Class GP2
         Dim SegUBnd As Integer
         Dim i, x, U As Integer
         Dim MiddlePoint As Point
-        Dim TopLeft As PointF
-        Dim BottomRight As PointF
+        Dim TopLeft As System.Drawing.PointF
+        Dim BottomRight As System.Drawing.PointF
         Dim CompSegs(UBound(oCompSegs)) As CompSegment
         Dim CompSeg As CompSegment
         Dim NewCompSegs() As CompSegment

@@ -43,10 +43,10 @@ Partial Public Class GP2
         Dim BarSpacing As Single, RadiusSegOnDLO As RadiusSegment
         Dim SpaceAtTop As Single = 0, SpaceAtBottom As Single = 0, CLO_SpaceAtTop As Single
         Dim SideOffset As Single
-        Dim HGBList As ZALDETIA.ClassLibrary.GrilleBarList, VGBList As ZALDETIA.ClassLibrary.GrilleBarList
+        Dim HGBList As GrilleBarList, VGBList As GrilleBarList
         Dim SmallestBarSpacingTop As Single, SmallestBarSpacingBottom As Single
-        Dim NumUpperHBar As Integer = 0, NumLowerHBar As Integer = 0, GrilleBarListTop As ZALDETIA.ClassLibrary.GrilleBarList
-        Dim GrilleBarListBottom As ZALDETIA.ClassLibrary.GrilleBarList
+        Dim NumUpperHBar As Integer = 0, NumLowerHBar As Integer = 0, GrilleBarListTop As GrilleBarList
+        Dim GrilleBarListBottom As GrilleBarList
         Dim BarArraytoSort() As Single
         Dim SuppPosition As Integer, UB As Integer, SuppCntr As Integer
         Dim CntrPlcmt, StartXOffset As Single

@@ -13,7 +13,7 @@ Imports ZALDETIA.BusinessLogic
 Imports ZALDETIA.Rendering
 
 Partial Public Class GP2
-    Inherits WeltaRia.GrillePattern.clsGrillePattern
+    Inherits clsGrillePattern
 
 #Region " Variable Declarations "
 
@@ -25,7 +25,7 @@ Partial Public Class GP2
     ''' spaced over a span or taken from existing prairie bars. Returns an empty list when the
     ''' segment needs none.
     ''' </summary>
-    Private Function AddSupportGrilleBars(ByVal oGlass As WeltaRia.Objects.Glass, ByVal CurrentTempCSeg As CompSegment, ByVal TempCSegs As CompSegment(), ByRef oGBList As GrilleBarList, ByRef oOffsets As Offsets, ByRef JoineryType As JoineryInfo, ByVal BPrevVertT As Boolean, ByVal bPrevHorzT As Boolean) As GrilleBarList
+    Private Function AddSupportGrilleBars(ByVal oGlass As Glass, ByVal CurrentTempCSeg As CompSegment, ByVal TempCSegs As CompSegment(), ByRef oGBList As GrilleBarList, ByRef oOffsets As Offsets, ByRef JoineryType As JoineryInfo, ByVal BPrevVertT As Boolean, ByVal bPrevHorzT As Boolean) As GrilleBarList
 
         Dim sBorder As Single
         Dim eBorder As Single

@@ -128,8 +128,8 @@ Partial Public Class GP2
         ' outputs at 0 as well.
         If Not IsNothing(tCompLengths) Then
             If (tCompLengths.Length > 0) Then
-                TotalStartX = tCompLengths(0).OAStartX()
-                TotalWidth = tCompLengths(0).OAWidth()
+                TotalStartX = tCompLengths(0).OAStartX
+                TotalWidth = tCompLengths(0).OAWidth
             End If
         End If
 
@@ -246,8 +246,8 @@ Partial Public Class GP2
 
         If Not IsNothing(tCompLengths) Then
             If (tCompLengths.Length > 0) Then
-                TotalHeight = tCompLengths(0).OAHeight()
-                TotalStartY = tCompLengths(0).OAStartY()
+                TotalHeight = tCompLengths(0).OAHeight
+                TotalStartY = tCompLengths(0).OAStartY
             End If
         End If
 
@@ -363,8 +363,8 @@ Partial Public Class GP2
 
         If Not IsNothing(tCompLengths) Then
             If (tCompLengths.Length > 0) Then
-                TotalHeight = tCompLengths(0).OAHeight()
-                TotalStartY = tCompLengths(0).OAStartY()
+                TotalHeight = tCompLengths(0).OAHeight
+                TotalStartY = tCompLengths(0).OAStartY
             End If
 
             Dim cs As CompSegment
@@ -388,9 +388,9 @@ Partial Public Class GP2
                     ' TotalSSHeight. Despite the names, both are side lengths that get compared
                     ' below.
                     Case GP2.CSOrientation.LeftSide
-                        TotalSSWidth = CSng(cs.CompLength())
+                        TotalSSWidth = CSng(cs.CompLength)
                     Case GP2.CSOrientation.RightSide
-                        TotalSSHeight = CSng(cs.CompLength())
+                        TotalSSHeight = CSng(cs.CompLength)
                 End Select
             Next
         End If

@@ -6,7 +6,7 @@ Imports WeltaRia.ClassLibrary
 Imports WeltaRia.WindowClassLibrary
 
 Partial Public Class GP2
-    Inherits WeltaRia.GrillePattern.clsGrillePattern
+    Inherits clsGrillePattern
 
     ''' <summary>
     ''' Customizes the Previous H or V Bars by type, pattern, and bar position

@@ -90,7 +90,7 @@ Partial Public Class GP2
 #End Region
 
 #Region "Question Change Logic"
-    Public Overrides Sub QuestionChangeLogic(ByVal changedquestion As WeltaRia.GrillePattern.Question, ByVal origquestion As WeltaRia.GrillePattern.Question)
+    Public Overrides Sub QuestionChangeLogic(ByVal changedquestion As Question, ByVal origquestion As Question)
         Dim p As Integer
         Dim oP2, oP As Glass
         Dim selectedquestion As Question

@@ -935,8 +935,8 @@ Partial Public Class GP2
                                                             If rightgrille.StartPoint.X < CalcSegArray(SegCount).RadSeg.CenterX Then
                                                                 gothicBars.AddRange(GetGothicGrilleBar(rightgrille.StartPoint.X, rightgrille.StartPoint.Y,
                                                                                     CalcSegArray(SegCount).RadSeg.CenterX, CalcSegArray(SegCount).RadSeg.CenterY,
-                                                                                    Grilleapp.BarThickness, WeltaRia.Interface.Glass.Direction.Left,
-                                                                                    WeltaRia.Interface.Glass.Gothic.Left, NewGlass, CutLengthGlass,
+                                                                                    Grilleapp.BarThickness, WeltaRia.Glass.Direction.Left,
+                                                                                    WeltaRia.Glass.Gothic.Left, NewGlass, CutLengthGlass,
                                                                                     internalCutLengthGlass, JoineryI))
                                                             Else
                                                                 ' arct reflects the arc centre about the end point
@@ -945,8 +945,8 @@ Partial Public Class GP2
                                                                 arct = rightgrille.EndPoint.X + (rightgrille.EndPoint.X - CalcSegArray(SegCount).RadSeg.CenterX)
                                                                 gothicBars.AddRange(GetGothicGrilleBar(rightgrille.EndPoint.X, rightgrille.EndPoint.Y, arct,
                                                                                     CalcSegArray(SegCount).RadSeg.CenterY, Grilleapp.BarThickness,
-                                                                                    WeltaRia.Interface.Glass.Direction.Right,
-                                                                                    WeltaRia.Interface.Glass.Gothic.Left, NewGlass, CutLengthGlass,
+                                                                                    WeltaRia.Glass.Direction.Right,
+                                                                                    WeltaRia.Glass.Gothic.Left, NewGlass, CutLengthGlass,
                                                                                     internalCutLengthGlass, JoineryI))
                                                             End If
 
@@ -1074,15 +1074,15 @@ Partial Public Class GP2
                                                                     gothicBars.AddRange(GetGothicGrilleBar(rightgrille.StartPoint.X, rightgrille.StartPoint.Y,
                                                                                         CalcSegArray(SegCount).RadSeg.CenterX,
                                                                                         CalcSegArray(SegCount).RadSeg.CenterY,
-                                                                                        Grilleapp.BarThickness, WeltaRia.Interface.Glass.Direction.Left,
-                                                                                        WeltaRia.Interface.Glass.Gothic.Left, LineSeg, NewGlass,
+                                                                                        Grilleapp.BarThickness, WeltaRia.Glass.Direction.Left,
+                                                                                        WeltaRia.Glass.Gothic.Left, LineSeg, NewGlass,
                                                                                         CutLengthGlass, internalCutLengthGlass, JoineryI))
                                                                 Else
                                                                     arct = rightgrille.EndPoint.X + (rightgrille.EndPoint.X - CalcSegArray(SegCount).RadSeg.CenterX)
                                                                     gothicBars.AddRange(GetGothicGrilleBar(rightgrille.EndPoint.X, rightgrille.EndPoint.Y, arct,
                                                                                         CalcSegArray(SegCount).RadSeg.CenterY, Grilleapp.BarThickness,
-                                                                                        WeltaRia.Interface.Glass.Direction.Right,
-                                                                                        WeltaRia.Interface.Glass.Gothic.Left, LineSeg, NewGlass,
+                                                                                        WeltaRia.Glass.Direction.Right,
+                                                                                        WeltaRia.Glass.Gothic.Left, LineSeg, NewGlass,
                                                                                         CutLengthGlass, internalCutLengthGlass, JoineryI))
 
                                                                 End If

@@ -15,7 +15,7 @@ Partial Public Class GP12
     ''' prefixed. Panes are matched by reference, so oglass must be the same instance that the list
     ''' holds.
     ''' </summary>
-    Private Function GetGlassDescription(ByVal oglass As Glass, ByVal FullGlassList As GlassList, ByVal oWindow As WeltaRia.BaseWindowComponents.AWindow, ByRef Joinery As JoineryInfo) As String
+    Private Function GetGlassDescription(ByVal oglass As Glass, ByVal FullGlassList As GlassList, ByVal oWindow As AWindow, ByRef Joinery As JoineryInfo) As String
 
         Dim NumGlasses As Integer
         Dim iGlass As Integer
@@ -250,10 +250,10 @@ Partial Public Class GP12
                                          ByVal yPoint As Single, _
                                          ByVal angle As Single, _
                                          ByVal BarThickness As Single, _
-                                         ByVal oGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                         ByVal oSurroundGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                         ByVal oSpacerGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                         ByRef JoineryType As JoineryInfo) As WeltaRia.BaseWindowComponents.GrilleBar
+                                         ByVal oGlass As Glass, _
+                                         ByVal oSurroundGlass As Glass, _
+                                         ByVal oSpacerGlass As Glass, _
+                                         ByRef JoineryType As JoineryInfo) As GrilleBar
 
         'Date: 9-19-08
         'Purpose:  Define a line in Inches, apply a specific Bar Thickness (outside to outside), and pass it back to the Arch library.
@@ -334,10 +334,10 @@ Partial Public Class GP12
                                           ByVal BarThickness As Single, _
                                           ByVal startTouch As Boolean, _
                                           ByVal TouchObj As Object, _
-                                          ByVal oGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                          ByVal oSurroundGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                          ByVal oSpacerGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                          ByRef JoineryType As JoineryInfo) As WeltaRia.BaseWindowComponents.GrilleBar
+                                          ByVal oGlass As Glass, _
+                                          ByVal oSurroundGlass As Glass, _
+                                          ByVal oSpacerGlass As Glass, _
+                                          ByRef JoineryType As JoineryInfo) As GrilleBar
 
         'Date: 9-19-08
         'Purpose:  Define a line in Inches, apply a specific Bar Thickness (outside to outside), and pass it back to the Arch library.
@@ -424,10 +424,10 @@ Partial Public Class GP12
                                          ByVal BarThickness As Single, _
                                          ByVal startTouch As Object, _
                                          ByVal endTouch As Object, _
-                                         ByVal oGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                         ByVal oSurroundGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                         ByVal oSpacerGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                         ByRef JoineryType As JoineryInfo) As WeltaRia.BaseWindowComponents.GrilleBar
+                                         ByVal oGlass As Glass, _
+                                         ByVal oSurroundGlass As Glass, _
+                                         ByVal oSpacerGlass As Glass, _
+                                         ByRef JoineryType As JoineryInfo) As GrilleBar
 
         'Date: 12-23-08
         'Purpose:  Define a line in Inches, apply a specific Bar Thickness (outside to outside), and pass it back to the Arch library.
@@ -498,10 +498,10 @@ Partial Public Class GP12
                                            ByVal radius As Single, _
                                            ByVal startAngle As Single, _
                                            ByVal BarThickness As Single, _
-                                           ByVal oGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                           ByVal oSurroundGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                           ByVal oSpacerGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                           ByRef JoineryType As JoineryInfo) As WeltaRia.BaseWindowComponents.GrilleBar
+                                           ByVal oGlass As Glass, _
+                                           ByVal oSurroundGlass As Glass, _
+                                           ByVal oSpacerGlass As Glass, _
+                                           ByRef JoineryType As JoineryInfo) As GrilleBar
         'Date: 11-19-08
         'Purpose:  Define a radial in Inches, apply a specific Bar Thickness (outside to outside), and pass it back to the Arch library.
         'Assumptions:  The xCenter and yCenter are defined with respect to the Lite coordinate system unless it is the center
@@ -565,10 +565,10 @@ Partial Public Class GP12
                                            ByVal BarThickness As Single, _
                                            ByVal startTouch As Boolean, _
                                            ByVal touchObject As Object, _
-                                           ByVal oGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                           ByVal oSurroundGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                           ByVal oSpacerGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                           ByRef JoineryType As JoineryInfo) As WeltaRia.BaseWindowComponents.GrilleBar
+                                           ByVal oGlass As Glass, _
+                                           ByVal oSurroundGlass As Glass, _
+                                           ByVal oSpacerGlass As Glass, _
+                                           ByRef JoineryType As JoineryInfo) As GrilleBar
         'Date: 11-19-08
         'Purpose:  Define a radial in Inches, apply a specific Bar Thickness (outside to outside), and pass it back to the Arch library.
         'Assumptions:  The xCenter and yCenter are defined with respect to the Lite coordinate system unless it is the center of the grille
@@ -630,10 +630,10 @@ Partial Public Class GP12
                                            ByVal BarThickness As Single, _
                                            ByVal startTouch As Object, _
                                            ByVal endTouch As Object, _
-                                           ByVal oGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                           ByVal oSurroundGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                           ByVal oSpacerGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                           ByRef JoineryType As JoineryInfo) As WeltaRia.BaseWindowComponents.GrilleBar
+                                           ByVal oGlass As Glass, _
+                                           ByVal oSurroundGlass As Glass, _
+                                           ByVal oSpacerGlass As Glass, _
+                                           ByRef JoineryType As JoineryInfo) As GrilleBar
         'Date: 12-23-08
         'Purpose:  Define a radial in Inches, apply a specific Bar Thickness (outside to outside), and pass it back to the Arch library.
         'Assumptions:  The xCenter and yCenter are defined with respect to the Lite coordinate system unless it is the center of the grille
@@ -692,10 +692,10 @@ Partial Public Class GP12
                                            ByVal CenterY As Single, _
                                            ByVal radius As Single, _
                                            ByVal BarThickness As Single, _
-                                           ByVal oGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                           ByVal oSurroundGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                           ByVal oSpacerGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                           ByRef JoineryType As JoineryInfo) As WeltaRia.BaseWindowComponents.GrilleBar
+                                           ByVal oGlass As Glass, _
+                                           ByVal oSurroundGlass As Glass, _
+                                           ByVal oSpacerGlass As Glass, _
+                                           ByRef JoineryType As JoineryInfo) As GrilleBar
 
         'Date: 9-19-08
         'Purpose:  Define a radial in Inches, apply a specific Bar Thickness (outside to outside), and pass it back to the Arch library.
@@ -751,10 +751,10 @@ Partial Public Class GP12
                                             ByVal endX As Single, _
                                             ByVal endY As Single, _
                                             ByVal BarThickness As Single, _
-                                            ByVal oGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                            ByVal oSurroundGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                            ByVal oSpacerGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                            ByRef JoineryType As JoineryInfo) As WeltaRia.BaseWindowComponents.GrilleBar
+                                            ByVal oGlass As Glass, _
+                                            ByVal oSurroundGlass As Glass, _
+                                            ByVal oSpacerGlass As Glass, _
+                                            ByRef JoineryType As JoineryInfo) As GrilleBar
 
         'Date: 9-22-08
         'Purpose:  Define a line in Inches, apply a specific Bar Thickness (outside to outside), and pass it back.
@@ -822,10 +822,10 @@ Partial Public Class GP12
                                            ByVal endY As Single, _
                                            ByVal radius As Single, _
                                            ByVal barThickness As Single, _
-                                           ByVal oGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                           ByVal oSurroundGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                           ByVal oSpacerGlass As WeltaRia.BaseWindowComponents.Glass, _
-                                           ByRef JoineryType As JoineryInfo) As WeltaRia.BaseWindowComponents.GrilleBar
+                                           ByVal oGlass As Glass, _
+                                           ByVal oSurroundGlass As Glass, _
+                                           ByVal oSpacerGlass As Glass, _
+                                           ByRef JoineryType As JoineryInfo) As GrilleBar
 
         Dim gb As GrilleBar
         Dim gbSpcr As GrilleBar

@@ -8,7 +8,7 @@ Partial Public Class GP12
     ''' exterior glass. Each overlay is copied by index, and only when its list has the same count
     ''' as the base list; otherwise that layer is left as built.
     ''' </summary>
-    Public Function GetGothicGrilleBar(ByVal pointX As Single, ByVal pointY As Single, ByVal centerX As Single, ByVal centerY As Single, ByVal barThickness As Single, ByVal dDirection As ZALDETIA.Interface.Glass.Direction, ByVal gType As ZALDETIA.Interface.Glass.Gothic, ByVal oGlass As ZALDETIA.Interface.Glass, ByVal oSurroundGlass As ZALDETIA.Interface.Glass, ByVal oSpacerGlass As ZALDETIA.Interface.Glass, ByRef JoineryType As GP12.JoineryInfo) As GrilleBarList
+    Public Function GetGothicGrilleBar(ByVal pointX As Single, ByVal pointY As Single, ByVal centerX As Single, ByVal centerY As Single, ByVal barThickness As Single, ByVal dDirection As Glass.Direction, ByVal gType As Glass.Gothic, ByVal oGlass As Glass, ByVal oSurroundGlass As Glass, ByVal oSpacerGlass As Glass, ByRef JoineryType As GP12.JoineryInfo) As GrilleBarList
         Dim i As Integer
         Dim oBar As GrilleBar
         Dim oBars As GrilleBarList
@@ -94,7 +94,7 @@ Partial Public Class GP12
     ''' <summary>
     ''' Same layering as the overload above, with sprLineBar also passed to every glass call.
     ''' </summary>
-    Public Function GetGothicGrilleBar(ByVal pointX As Single, ByVal pointY As Single, ByVal centerX As Single, ByVal centerY As Single, ByVal barThickness As Single, ByRef dDirection As ZALDETIA.Interface.Glass.Direction, ByRef gType As ZALDETIA.Interface.Glass.Gothic, ByRef sprLineBar As LineSegment, ByVal oGlass As ZALDETIA.Interface.Glass, ByVal oSurroundGlass As ZALDETIA.Interface.Glass, ByVal oSpacerGlass As ZALDETIA.Interface.Glass, ByRef JoineryType As GP12.JoineryInfo) As GrilleBarList
+    Public Function GetGothicGrilleBar(ByVal pointX As Single, ByVal pointY As Single, ByVal centerX As Single, ByVal centerY As Single, ByVal barThickness As Single, ByRef dDirection As Glass.Direction, ByRef gType As Glass.Gothic, ByRef sprLineBar As LineSegment, ByVal oGlass As Glass, ByVal oSurroundGlass As Glass, ByVal oSpacerGlass As Glass, ByRef JoineryType As GP12.JoineryInfo) As GrilleBarList
         Dim i As Integer
         Dim oBar As GrilleBar
         Dim oBars As GrilleBarList

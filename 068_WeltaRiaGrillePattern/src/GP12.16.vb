@@ -37,8 +37,8 @@ Partial Public Class GP12
         For i = 0 To UBound(TempSeg2)
             ReDim Preserve TempSeg(i)
 
-            TempSeg(i).EndPoint = New System.Drawing.Point
-            TempSeg(i).StartPoint = New System.Drawing.Point
+            TempSeg(i).EndPoint = New Point
+            TempSeg(i).StartPoint = New Point
 
             TempSeg(i).JoineryEndAngle = TempSeg2(i).JoineryEndAngle
             TempSeg(i).EndPoint.X = TempSeg2(i).EndPoint.X
@@ -190,8 +190,8 @@ Partial Public Class GP12
                 For i = 0 To UBound(TempSegs)
                     ReDim Preserve ISSegs(i)
 
-                    ISSegs(i).EndPoint = New System.Drawing.Point
-                    ISSegs(i).StartPoint = New System.Drawing.Point
+                    ISSegs(i).EndPoint = New Point
+                    ISSegs(i).StartPoint = New Point
 
                     ISSegs(i).JoineryEndAngle = TempSegs(i).JoineryEndAngle
                     ISSegs(i).EndPoint.X = TempSegs(i).EndPoint.X
@@ -597,7 +597,7 @@ Partial Public Class GP12
         sngStartX = 0
         sngStartY = 0
         For Each tempseg In SegList
-            If tempseg.SegmentType = WeltaRia.Structures.SegmentTypes.Line Then
+            If tempseg.SegmentType = SegmentTypes.Line Then
                 templine = CType(tempseg, LineSegment)
                 tmpStartX = templine.StartX
                 tmpStartY = templine.StartY

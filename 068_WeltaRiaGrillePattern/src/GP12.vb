@@ -117,7 +117,7 @@ Partial Public Class GP12
         If JoineryI.ReorderGlass Then ReorderGlass(True)
     End Sub
 
-    Public Overrides Sub QuestionChangeLogic(ByVal changedquestion As WeltaRia.GrillePattern.Question, ByVal origquestion As WeltaRia.GrillePattern.Question)
+    Public Overrides Sub QuestionChangeLogic(ByVal changedquestion As Question, ByVal origquestion As Question)
         Dim FirstChangedGlass As Glass
         Dim oGlass As Glass
 
@@ -296,7 +296,7 @@ Partial Public Class GP12
                     End If
 
                     'this sub is to take advantage of the prebuilt renaissance pattern
-                    ApplyRenaissancePattern(oGlass)
+                    SetStandards(oGlass)
                     SetSpecifyValues(oGlass)
 
                     Dim StandardNumHigh As Integer

@@ -32,7 +32,7 @@ Public Class Rectangle
         Dim sngDepth, sngHeight, FrameStartX, FrameStartY As System.Single
         Dim SpacerSideOffset, SpacerRightOffset, SpacerSillOffset, SpacerHeadOffset As System.Single
         Dim DOSideOffset, DORightOffset, DOSillOffset, DOHeadOffset As System.Single
-        Dim oGlass As WeltaRia.Parametrics.Glass
+        Dim oGlass As WeltaRia.Glass
         Dim oLayerContainerInside, LayerContainer As DorroTo.RenderControl.Primes.LayerContainer
         sngDepth = m_AL.Item("Frame Width").f
         sngHeight = m_AL.Item("Frame Height").f
@@ -287,7 +287,7 @@ Public Class Rectangle
 
             oALLayers.Add(LayerContainerDO)
             If CreateNew Then
-                oGlass = New WeltaRia.Parametrics.Glass
+                oGlass = New WeltaRia.Glass
             Else
                 oGlass = glass.Item(0)
             End If

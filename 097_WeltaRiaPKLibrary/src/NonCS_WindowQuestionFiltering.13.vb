@@ -2,7 +2,6 @@ Imports ZALDETIA.CommonLibrary
 Imports ZALDETIA.DataAccessInterface
 Imports WeltaRia
 Imports ZALDETIA.PerformanceRatings.Interfaces
-Imports FENMERO = ZALDETIA.PerformanceRatings.Interfaces.PerformanceRatingInterfaces
 Imports DP = ZALDETIA.PerformanceRatings.Interfaces.DesignPressureInterfaces
 
 Partial Public Class NonCS_WindowQuestionFiltering

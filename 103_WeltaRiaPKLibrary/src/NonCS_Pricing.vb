@@ -3,8 +3,8 @@ Imports ZALDETIA.CommonLibrary.NameValue
 Imports ZALDETIA.CommonLibrary.Quotation
 Imports ZALDETIA.CommonLibrary.StockUnits
 Imports WeltaRia
-Imports WeltaRia.SharedLibrary
-Imports WeltaRia.SharedLibrary.QnAHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary.QnAHelpers
 
 Public Class NonCS_Pricing
     Inherits VSAPKLibrary
@@ -566,13 +566,13 @@ Public Class NonCS_Pricing
     Public Sub AddPricingHistory(ByVal ModName As String, _
                                  ByVal AfterValue As Single, _
                                  ByVal UnitNumber As Single, _
-                                 ByVal SubUnitNumber As Single, _
-                                 ByVal Type As SubUnitTypes, _
-                                 ByVal MullNumber As Single, _
-                                 ByVal Action As String, _
-                                 ByVal RuleID As Integer, _
-                                 ByVal RuleValue As Single, _
-                                 ByVal TempPriceMods As Boolean)
+                                 Optional ByVal SubUnitNumber As Single = -1, _
+                                 Optional ByVal Type As SubUnitTypes = CType(-1, SubUnitTypes), _
+                                 Optional ByVal MullNumber As Single = -1, _
+                                 Optional ByVal Action As String = "", _
+                                 Optional ByVal RuleID As Integer = 0, _
+                                 Optional ByVal RuleValue As Single = 0, _
+                                 Optional ByVal TempPriceMods As Boolean = False)
         If Not HistoryEnabled Then Exit Sub
         Dim Entry As New PricingHistoryEntry
         Dim iType As Integer
@@ -1307,7 +1307,7 @@ Public Class NonCS_Pricing
             fWidth = 0
             fHeight = 0
         Else
-            VSALibrary.WindowGroup.GetOverallDimensions(wg, fWidth, fHeight)
+            wg.GetOverallDimensions(True, True, fWidth, fHeight)
         End If
     End Sub
 
@@ -1893,6 +1893,10 @@ Public Class NonCS_Pricing
         CatalogListPrice = 0
         Discount = 1
         Promotion = 2
+        ' Members the PK libraries name (appended).
+        None = 3
+        Standard = 4
+        Misc = 5
     End Enum
 
     ''' <summary>

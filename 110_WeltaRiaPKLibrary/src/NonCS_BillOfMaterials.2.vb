@@ -273,7 +273,7 @@ Partial Public Class NonCS_BillOfMaterials
 
     Public Sub GetCustomWrappingValueCalculations(ByVal common As MIREVELCommon, ByVal oAssemblies As BOMAssemblyList, Optional ByVal mulls As MullList = Nothing)
         ' mulls may be Nothing. It is handed to the wrapping hooks as given.
-        Dim BaseUnitObject As New VSAPKLibrary.BaseUnitObject(CalculateBOMBaseUnitTypes.Wrapping, common:=common)
+        Dim BaseUnitObject As New BaseUnitObject(CalculateBOMBaseUnitTypes.Wrapping, common:=common)
         BaseUnitObject.mulllist = mulls
         GetCustomXValueCalculationsPrivate(BaseUnitObject, oAssemblies)
     End Sub
@@ -302,22 +302,22 @@ Partial Public Class NonCS_BillOfMaterials
     ''' </summary>
     <Obsolete("Use the WeltaRia.PKLibrary.PKDataAccess class to run any custom queries on " + _
               "the PK database.", True)> _
-    Public Function ExecuteOLEDBQuery(ByVal SelectCommand As String) As Data.DataSet
+    Public Function ExecuteOLEDBQuery(ByVal SelectCommand As String) As System.Data.DataSet
         Return Nothing
     End Function
 
     <Obsolete("Use the WeltaRia.PKLibrary.PKDataAccess class to run any custom queries on the PK database.", True)> _
-    Public Function ExecuteOLEDBQuery(ByVal SelectCommand As String, ByVal Connection As System.Data.IDbConnection) As Data.DataSet
+    Public Function ExecuteOLEDBQuery(ByVal SelectCommand As String, ByVal Connection As System.Data.IDbConnection) As System.Data.DataSet
         Return Nothing
     End Function
 
     <Obsolete("Use the WeltaRia.PKLibrary.PKDataAccess class to run any custom queries on the PK database.", True)> _
-    Public Function ExecuteOLEDBQuery(ByVal SelectCommand As String, ByVal TableName As String, ByVal Connection As System.Data.IDbConnection) As Data.DataSet
+    Public Function ExecuteOLEDBQuery(ByVal SelectCommand As String, ByVal TableName As String, ByVal Connection As System.Data.IDbConnection) As System.Data.DataSet
         Return Nothing
     End Function
 
     <Obsolete("Use the WeltaRia.PKLibrary.PKDataAccess class to run any custom queries on the PK database.", True)> _
-    Public Function ExecuteOLEDBQuery(ByVal SelectCommands() As String, ByVal TableNames() As String, ByVal Connection As System.Data.IDbConnection) As Data.DataSet
+    Public Function ExecuteOLEDBQuery(ByVal SelectCommands() As String, ByVal TableNames() As String, ByVal Connection As System.Data.IDbConnection) As System.Data.DataSet
         Return Nothing
     End Function
 

@@ -66,7 +66,7 @@ Partial Public Class NonCS_BillOfMaterials
     ''' </summary>
     Public Function NewGetAssembly(ByVal assemblyID As Integer) As BOMAssembly
         Dim Assembly As New BOMAssembly
-        Dim assemblyDefinition As BillOfMaterials.AssemblyDefinition = Nothing
+        Dim assemblyDefinition As WeltaRia.BillOfMaterials.AssemblyDefinition = Nothing
         If m_oAssemblyDefinitions.TryGetValue(assemblyID, assemblyDefinition) Then
             Assembly.Name = assemblyDefinition.Name
             Assembly.Order = assemblyDefinition.Order
@@ -90,7 +90,7 @@ Partial Public Class NonCS_BillOfMaterials
     ''' </summary>
     Public Function NewGetInstruction(ByVal instructionID As Integer) As BOMInstruction
         Dim Instruction As New BOMInstruction
-        Dim instructionDefinition As BillOfMaterials.InstructionDefinition = Nothing
+        Dim instructionDefinition As WeltaRia.BillOfMaterials.InstructionDefinition = Nothing
         If m_oInstructionDefinitions.TryGetValue(instructionID, instructionDefinition) Then
             Instruction.Name = instructionDefinition.Name
             Instruction.Order = instructionDefinition.Order
@@ -105,7 +105,7 @@ Partial Public Class NonCS_BillOfMaterials
     ''' </summary>
     Public Function NewGetPart(ByVal partID As Integer) As BOMPart
         Dim Part As New BOMPart
-        Dim partDefinition As BillOfMaterials.PartDefinition = Nothing
+        Dim partDefinition As WeltaRia.BillOfMaterials.PartDefinition = Nothing
         If m_oPartDefinitions.TryGetValue(partID, partDefinition) Then
             Part.Name = partDefinition.Name
             Part.Order = partDefinition.Order
@@ -128,7 +128,7 @@ Partial Public Class NonCS_BillOfMaterials
     ''' </summary>
     Public Function NewGetRoutingCode(ByVal routingCodeID As Integer) As BOMRoutingCode
         Dim RoutingCode As New BOMRoutingCode
-        Dim routingCodeDefinition As BillOfMaterials.RoutingCodeDefinition = Nothing
+        Dim routingCodeDefinition As WeltaRia.BillOfMaterials.RoutingCodeDefinition = Nothing
         If m_oRoutingCodeDefinitions.TryGetValue(routingCodeID, routingCodeDefinition) Then
             RoutingCode.Code = routingCodeDefinition.Code
             RoutingCode.Order = routingCodeDefinition.Order
@@ -167,7 +167,7 @@ Partial Public Class NonCS_BillOfMaterials
             ' Loaded on the first call and reused for the life of this instance.
             m_oInstructionToUom = DataAccess.GetBomInstructionUnitsOfMeasure
         End If
-        Dim InstructionUnitOfMeasures As IReadOnlyList(Of BillOfMaterials.InstructionUnitOfMeasure) = Nothing
+        Dim InstructionUnitOfMeasures As IReadOnlyList(Of WeltaRia.BillOfMaterials.InstructionUnitOfMeasure) = Nothing
         If Not m_oInstructionToUom.TryGetValue(instructionID, InstructionUnitOfMeasures) OrElse _
             InstructionUnitOfMeasures Is Nothing OrElse InstructionUnitOfMeasures.Count = 0 Then
             Return Nothing
@@ -185,7 +185,7 @@ Partial Public Class NonCS_BillOfMaterials
         Dim instructionsListOrder As Integer = instruction.Order
         Dim instructionsList As New BOMInstructionList
 
-        For Each uom As BillOfMaterials.InstructionUnitOfMeasure In InstructionUnitOfMeasures
+        For Each uom As WeltaRia.BillOfMaterials.InstructionUnitOfMeasure In InstructionUnitOfMeasures
             ' Variants take consecutive orders after the base instruction. Example: base order 10
             ' with two units gives 11 and 12.
             instructionsListOrder += 1

@@ -280,6 +280,17 @@ Partial Public Class NonCS_BillOfMaterials
     End Function
 
     ''' <summary>
+    ''' The same condition under the argument names some scripts pass (ConditionName, ConditionParam), handed on by
+    ''' the parameter's kind.
+    ''' </summary>
+    Protected Function CustomCondition(ByVal ConditionName As String, ByVal ConditionParam As Object) As Boolean
+        If TypeOf ConditionParam Is CustomWindowBOMExclusionConditionParam Then Return CustomCondition(ConditionName, DirectCast(ConditionParam, CustomWindowBOMExclusionConditionParam))
+        If TypeOf ConditionParam Is CustomWrappingBOMExclusionConditionParam Then Return CustomCondition(ConditionName, DirectCast(ConditionParam, CustomWrappingBOMExclusionConditionParam))
+        If TypeOf ConditionParam Is CustomMullBOMExclusionConditionParam Then Return CustomCondition(ConditionName, DirectCast(ConditionParam, CustomMullBOMExclusionConditionParam))
+        Return CustomCondition(ConditionName, DirectCast(ConditionParam, CustomBOMValueConditionParam))
+    End Function
+
+    ''' <summary>
     ''' Returns the text "0" unless overridden, so callers get a numeric string rather than an
     ''' empty one.
     ''' </summary>
@@ -327,11 +338,11 @@ Partial Public Class NonCS_BillOfMaterials
 
     Public Overridable Function CSGetProductType(ByVal window As AWindow) As String
         ' Asks for the backend name of the current answer, rather than the display name.
-        Return GetCurrentAnswersName(window, "Unit Type", "Product Type", SharedLibrary.NameTypes.BackendName)
+        Return SharedLibrary.QnAHelpers.GetCurrentAnswersName(window, "Unit Type", "Product Type", SharedLibrary.NameTypes.BackendName)
     End Function
 
     Public Overridable Function CSGetProductSeries(ByVal window As AWindow) As String
-        Return GetCurrentAnswersName(window, "Unit Type", "Series", SharedLibrary.NameTypes.BackendName)
+        Return SharedLibrary.QnAHelpers.GetCurrentAnswersName(window, "Unit Type", "Series", SharedLibrary.NameTypes.BackendName)
     End Function
 
     ''' <summary>
@@ -526,7 +537,7 @@ Partial Public Class NonCS_BillOfMaterials
     Public Overridable Sub AfterCalculateSKUHashCode(ByVal Params As CalculateSKUHashCodeParameters)
     End Sub
 
-    Protected Function Round(ByVal Input As Single, ByVal Precision As Single, ByVal Dir As RoundingDirections) As Single
+    Protected Function Round(ByVal Input As Single, Optional ByVal Precision As Single = 1, Optional ByVal Dir As RoundingDirections = RoundingDirections.Nearest) As Single
         Return SharedLibrary.Round(Input, Precision, Dir)
     End Function
 

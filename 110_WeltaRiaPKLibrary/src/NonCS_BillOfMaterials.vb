@@ -107,9 +107,9 @@ Partial Public Class NonCS_BillOfMaterials
     ''' <param name="target">Target which has been assigned the value or its action has been performed</param>
     ''' <remarks></remarks>
     Protected Sub AddHistoryLogEntryFilterRule(ByVal ruleID As Integer, ByVal returnValue As String,
-                                               ByVal assemblyID As Integer, ByVal instructionID As Integer,
-                                               ByVal partID As Integer, ByVal routingCodeID As Integer,
-                                               ByVal action As BomHistoryActions, ByVal target As BomHistoryTargets)
+                                               ByVal assemblyID As Integer, Optional ByVal instructionID As Integer = -1,
+                                               Optional ByVal partID As Integer = -1, Optional ByVal routingCodeID As Integer = -1,
+                                               Optional ByVal action As BomHistoryActions = BomHistoryActions.NoAction, Optional ByVal target As BomHistoryTargets = BomHistoryTargets.NoTarget)
         ' Returns before the entry is built, which avoids the name lookups when logging is
         ' off.
         If Not Me.HistoryEnabled Then Exit Sub
@@ -133,10 +133,10 @@ Partial Public Class NonCS_BillOfMaterials
     ''' <param name="value">Value set to the suitable part of the BOM</param>
     ''' <remarks></remarks>
     Protected Sub AddHistoryLogEntryStandardValueRule(ByVal ruleID As Integer, ByVal returnValue As String,
-                                                      ByVal assemblyID As Integer, ByVal instructionID As Integer,
-                                                      ByVal partID As Integer, ByVal routingCodeID As Integer,
-                                                      ByVal action As BomHistoryActions, ByVal target As BomHistoryTargets,
-                                                      ByVal value As String)
+                                                      ByVal assemblyID As Integer, Optional ByVal instructionID As Integer = -1,
+                                                      Optional ByVal partID As Integer = -1, Optional ByVal routingCodeID As Integer = -1,
+                                                      Optional ByVal action As BomHistoryActions = BomHistoryActions.NoAction, Optional ByVal target As BomHistoryTargets = BomHistoryTargets.NoTarget,
+                                                      Optional ByVal value As String = "")
         If Not Me.HistoryEnabled Then Exit Sub
 
         Dim historyEntry As IPkScriptHistoryEntry = GetGenericValueHistoryEntry(ruleID, returnValue, assemblyID, instructionID, partID, routingCodeID, action, target, value)
@@ -158,10 +158,10 @@ Partial Public Class NonCS_BillOfMaterials
     ''' <param name="lookupTableName">Lookup table directly referenced/indirectly used by the rule</param>
     ''' <remarks></remarks>
     Protected Sub AddHistoryLogEntryLookupTableRule(ByVal ruleID As Integer, ByVal returnValue As String,
-                                             ByVal assemblyID As Integer, ByVal instructionID As Integer,
-                                             ByVal partID As Integer, ByVal routingCodeID As Integer,
-                                             ByVal action As BomHistoryActions, ByVal target As BomHistoryTargets,
-                                             ByVal lookupTableName As String)
+                                             ByVal assemblyID As Integer, Optional ByVal instructionID As Integer = -1,
+                                             Optional ByVal partID As Integer = -1, Optional ByVal routingCodeID As Integer = -1,
+                                             Optional ByVal action As BomHistoryActions = BomHistoryActions.NoAction, Optional ByVal target As BomHistoryTargets = BomHistoryTargets.NoTarget,
+                                             Optional ByVal lookupTableName As String = "")
         If Not Me.HistoryEnabled Then Exit Sub
 
         ' The action text names the table as "lookup table <name>".
@@ -203,6 +203,28 @@ Partial Public Class NonCS_BillOfMaterials
     End Sub
 
     ''' <summary>
+    ''' An entry for a rule given by its number as text, with the value it produced (the form some scripts log with).
+    ''' </summary>
+    Protected Sub AddHistoryLogEntry(Optional ByVal action As BomHistoryActions = BomHistoryActions.NoAction, Optional ByVal ruleID As String = "", Optional ByVal value As String = "")
+        If Not Me.HistoryEnabled Then Exit Sub
+        AddHistoryEntry(GetGenericValueHistoryEntry(CInt(Val(ruleID)), value, -1, -1, -1, -1, action, BomHistoryTargets.NoTarget, value))
+    End Sub
+
+    ''' <summary>
+    ''' The same entry for the scripts that leave arguments out (a ParamArray takes no Optional parameters
+    ''' beside it): up to three function parameters, the ones given passed on.
+    ''' </summary>
+    Protected Sub AddHistoryLogEntryVirtualFunctionRule(ByVal ruleID As Integer, ByVal returnValue As String,
+                                                       ByVal assemblyID As Integer, Optional ByVal instructionID As Integer = -1,
+                                                       Optional ByVal partID As Integer = -1, Optional ByVal routingCodeID As Integer = -1,
+                                                       Optional ByVal action As BomHistoryActions = BomHistoryActions.NoAction, Optional ByVal target As BomHistoryTargets = BomHistoryTargets.NoTarget,
+                                                       Optional ByVal customFunctionName As String = "", Optional ByVal param1 As String = Nothing,
+                                                       Optional ByVal param2 As String = Nothing, Optional ByVal param3 As String = Nothing)
+        Dim functionParams = New String() {param1, param2, param3}.Where(Function(p) p IsNot Nothing).ToArray()
+        AddHistoryLogEntryVirtualFunctionRule(ruleID, returnValue, assemblyID, instructionID, partID, routingCodeID, action, target, customFunctionName, functionParams)
+    End Sub
+
+    ''' <summary>
     ''' Adds an entry to the history log for custom function rules which perform custom function based actions on the target
     ''' </summary>
     ''' <param name="ruleID">Rule's unique ID for reference</param>
@@ -216,10 +238,10 @@ Partial Public Class NonCS_BillOfMaterials
     ''' <param name="customFunctionName">Name of the custom function directly referenced/indirectly used by the rule</param>
     ''' <remarks></remarks>
     Protected Sub AddHistoryLogEntryCustomFunctionRule(ByVal ruleID As Integer, ByVal returnValue As String,
-                                                       ByVal assemblyID As Integer, ByVal instructionID As Integer,
-                                                       ByVal partID As Integer, ByVal routingCodeID As Integer,
-                                                       ByVal action As BomHistoryActions, ByVal target As BomHistoryTargets,
-                                                       ByVal customFunctionName As String)
+                                                       ByVal assemblyID As Integer, Optional ByVal instructionID As Integer = -1,
+                                                       Optional ByVal partID As Integer = -1, Optional ByVal routingCodeID As Integer = -1,
+                                                       Optional ByVal action As BomHistoryActions = BomHistoryActions.NoAction, Optional ByVal target As BomHistoryTargets = BomHistoryTargets.NoTarget,
+                                                       Optional ByVal customFunctionName As String = "")
         If Not Me.HistoryEnabled Then Exit Sub
 
         Dim historyEntry As IPkScriptHistoryEntry = GetGenericValueHistoryEntry(ruleID, returnValue, assemblyID, instructionID, partID, routingCodeID, action, target, "custom function " & customFunctionName)

@@ -368,7 +368,7 @@ Partial Public Class NonCS_BillOfMaterials
     ''' length, orientation and thickness, then radii, cut angles and notches. Bar Num is added by
     ''' the caller. Numeric values become text by implicit conversion in the current culture.
     ''' </summary>
-    Public Overridable Function BuildGrilleBarBOMPart(ByVal SourceGrilleBarBom As WeltaRia.PKLibrary.GrilleBOMLogic.GrilleBarBom) As MultilevelBomPart
+    Public Overridable Function BuildGrilleBarBOMPart(ByVal SourceGrilleBarBom As GrilleBOMLogic.GrilleBarBom) As MultilevelBomPart
         Dim NotchCount As Integer
         Dim LastValue As Single
 
@@ -388,9 +388,9 @@ Partial Public Class NonCS_BillOfMaterials
         ' Angles are held in radians and reported in degrees rounded to 2 places, so 0.7854 rad
         ' gives 45. Both angles are written when either rounds above 0. When neither rounds above
         ' 0, whether negative or near zero, neither is written.
-        If Round(SourceGrilleBarBom.BarCutAngle.StartAngle * 180 / PI, 2) > 0 Or Round(SourceGrilleBarBom.BarCutAngle.EndAngle * 180 / PI, 2) > 0 Then
-            AddGrilleBOMPartInstruction(BuildGrilleBarBOMPart, SourceGrilleBarBom, "Bar Start Cut Angle", Round(SourceGrilleBarBom.BarCutAngle.StartAngle * 180 / PI, 2))
-            AddGrilleBOMPartInstruction(BuildGrilleBarBOMPart, SourceGrilleBarBom, "Bar End Cut Angle", Round(SourceGrilleBarBom.BarCutAngle.EndAngle * 180 / PI, 2))
+        If Round(SourceGrilleBarBom.BarCutAngle(0) * 180 / PI, 2) > 0 Or Round(SourceGrilleBarBom.BarCutAngle(1) * 180 / PI, 2) > 0 Then
+            AddGrilleBOMPartInstruction(BuildGrilleBarBOMPart, SourceGrilleBarBom, "Bar Start Cut Angle", Round(SourceGrilleBarBom.BarCutAngle(0) * 180 / PI, 2))
+            AddGrilleBOMPartInstruction(BuildGrilleBarBOMPart, SourceGrilleBarBom, "Bar End Cut Angle", Round(SourceGrilleBarBom.BarCutAngle(1) * 180 / PI, 2))
         End If
 
         NotchCount = 0
@@ -420,7 +420,7 @@ Partial Public Class NonCS_BillOfMaterials
     ''' within 0.001 in Y give "Horizontal", checked in that order, so a zero-length bar counts as
     ''' "Vertical". Surround bars get " Surround" appended, for example "Horizontal Surround".
     ''' </summary>
-    Public Overridable Function GetGrilleBarTemplatePartType(ByVal SourceGrilleBarBom As WeltaRia.PKLibrary.GrilleBOMLogic.GrilleBarBom, ByVal grilleSettings As GrilleBOMLogic.GrilleBOMSettings) As String
+    Public Overridable Function GetGrilleBarTemplatePartType(ByVal SourceGrilleBarBom As GrilleBOMLogic.GrilleBarBom, ByVal grilleSettings As GrilleBOMLogic.GrilleBOMSettings) As String
         'Depending on the orientation of the bar we can determine the multiple parts that make up the actual bar overall.
         'The name of the part should be the first part of the name of the group of parts to match the template.
         GetGrilleBarTemplatePartType = ""
@@ -448,7 +448,7 @@ Partial Public Class NonCS_BillOfMaterials
     ''' Adds one named instruction to a part. The value parameter is a String, so numeric arguments
     ''' are converted at the call.
     ''' </summary>
-    Public Overridable Sub AddGrilleBOMPartInstruction(ByVal SourcePart As MultilevelBomPart, ByVal SourceGrilleBarBom As WeltaRia.PKLibrary.GrilleBOMLogic.GrilleBarBom, ByVal InstructionName As String, ByVal InstructionValue As String)
+    Public Overridable Sub AddGrilleBOMPartInstruction(ByVal SourcePart As MultilevelBomPart, ByVal SourceGrilleBarBom As GrilleBOMLogic.GrilleBarBom, ByVal InstructionName As String, ByVal InstructionValue As String)
         Dim NewInstruction As MultilevelBomInstruction = Nothing
 
         'WE need a method for adding instructions to the MultiLevelBomPart object.

@@ -337,18 +337,18 @@ Partial Public Class CalcLimitations
     ''' </summary>
     Private Sub ValidateStopper3backset(ByVal oCommon As ParadigmPlus.VSACommon)
         Dim w As Window
-        Dim qgFrame, qgHardware As QuestionGroup
+        Dim qgFrame, oQGHardware As QuestionGroup
         Dim qStopper, qBackset As Question
         If Not oCommon Is Nothing AndAlso Not oCommon.Windows Is Nothing Then
             For Each w In oCommon.Windows
                 If Not w Is Nothing Then
                     qgFrame = w.QuestionGroups.Item("Frame")
-                    qgHardware = w.QuestionGroups.Item(qgHARDWARE)
-                    If Not qgFrame Is Nothing AndAlso Not qgHardware Is Nothing Then
-                        qBackset = qgHardware.Questions.Item("Bore Backset")
+                    oQGHardware = w.QuestionGroups.Item(qgHARDWARE)
+                    If Not qgFrame Is Nothing AndAlso Not oQGHardware Is Nothing Then
+                        qBackset = oQGHardware.Questions.Item("Bore Backset")
                         qStopper = qgFrame.Questions.Item("PVC Multipurpose moulding")
                         If Not qBackset Is Nothing AndAlso Not qStopper Is Nothing Then
-                            Dim sBackset As String = qgHardware.Questions.Item("Bore Backset").CurrentAnswerBackendName
+                            Dim sBackset As String = oQGHardware.Questions.Item("Bore Backset").CurrentAnswerBackendName
                             Dim sStopper As String = qgFrame.Questions.Item("PVC Multipurpose moulding").CurrentAnswerBackendName
                             If Not sBackset Is Nothing AndAlso Not sStopper Is Nothing Then
                                 ' This is an exact, case-sensitive match. The backset backend name

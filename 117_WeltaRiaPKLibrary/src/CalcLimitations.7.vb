@@ -60,7 +60,7 @@ Partial Public Class CalcLimitations
         If q IsNot Nothing AndAlso q.Visible Then 'IF question not nothing then add grille length
             If IsThisAHingeDoor(Window.ParentCommon) Then
                 Return CSng(q.CurrentFloatValue + 0.5)
-            ElseIf IsThisASliderDoor(Window.ParentCommon) Then
+            ElseIf CSSharedFunctions.IsThisASliderDoor(Window.ParentCommon) Then
                 Return CSng(q.CurrentFloatValue + 0.625)
             Else
                 Return q.CurrentFloatValue

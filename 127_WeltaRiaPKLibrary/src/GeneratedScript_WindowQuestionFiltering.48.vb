@@ -21,7 +21,7 @@ Partial Public Class GeneratedScript_WindowQuestionFiltering
 #Region "Post Answer"
 
     <WeltaRia.JitInPKCaching()> _
-    Private Sub WindowQuestionFiltering_R88549(ByVal SourceWindow As WeltaRia.AWindow, ByVal wrapProps As NonCS_WindowQuestionFiltering.WrapInfo_WNF, ByVal winProps As NonCS_WindowQuestionFiltering.WindowInfo_WNF, ByVal wsProps As NonCS_WindowQuestionFiltering.WindowSetInfo_WNF)
+    Private Sub WindowQuestionFiltering_R88549(ByVal SourceWindow As WeltaRia.AWindow, ByVal wrapProps As WrapInfo_WNF, ByVal winProps As WindowInfo_WNF, ByVal wsProps As WindowSetInfo_WNF)
         ' This starts true for any series other than Eclispe whose door model is none of the
         ' five named models, an empty answer included. The later branches run only when it is
         ' false.
@@ -89,7 +89,7 @@ Partial Public Class GeneratedScript_WindowQuestionFiltering
     End Sub
 
     <WeltaRia.JitInPKCaching()> _
-    Private Sub WindowQuestionFiltering_R88550(ByVal SourceWindow As WeltaRia.AWindow, ByVal wrapProps As NonCS_WindowQuestionFiltering.WrapInfo_WNF, ByVal winProps As NonCS_WindowQuestionFiltering.WindowInfo_WNF, ByVal wsProps As NonCS_WindowQuestionFiltering.WindowSetInfo_WNF)
+    Private Sub WindowQuestionFiltering_R88550(ByVal SourceWindow As WeltaRia.AWindow, ByVal wrapProps As WrapInfo_WNF, ByVal winProps As WindowInfo_WNF, ByVal wsProps As WindowSetInfo_WNF)
         ' This is the same pattern as R88549 for the Legacy series. It starts true for other
         ' series whose door model is none of the five named models.
         Dim a As Boolean = Not ((winProps.iSeriesID = ProductSeries.Legacy) OrElse (winProps.QV258_Garden_DoorModelAnswer = "Select"))
@@ -144,7 +144,7 @@ Partial Public Class GeneratedScript_WindowQuestionFiltering
     End Sub
 
     <WeltaRia.JitInPKCaching()> _
-    Private Sub WindowQuestionFiltering_R84885(ByVal SourceWindow As WeltaRia.AWindow, ByVal wrapProps As NonCS_WindowQuestionFiltering.WrapInfo_WNF, ByVal winProps As NonCS_WindowQuestionFiltering.WindowInfo_WNF, ByVal wsProps As NonCS_WindowQuestionFiltering.WindowSetInfo_WNF)
+    Private Sub WindowQuestionFiltering_R84885(ByVal SourceWindow As WeltaRia.AWindow, ByVal wrapProps As WrapInfo_WNF, ByVal winProps As WindowInfo_WNF, ByVal wsProps As WindowSetInfo_WNF)
         ' Laminated sealed units qualify with any glass type, while double sealed units
         ' qualify only with the glass types listed below. Any other glazing method leaves
         ' purchasing and scrap untouched.
@@ -192,7 +192,7 @@ Partial Public Class GeneratedScript_WindowQuestionFiltering
     End Sub
 
     <WeltaRia.JitInPKCaching()> _
-    Private Sub WindowQuestionFiltering_R84886(ByVal SourceWindow As WeltaRia.AWindow, ByVal wrapProps As NonCS_WindowQuestionFiltering.WrapInfo_WNF, ByVal winProps As NonCS_WindowQuestionFiltering.WindowInfo_WNF, ByVal wsProps As NonCS_WindowQuestionFiltering.WindowSetInfo_WNF)
+    Private Sub WindowQuestionFiltering_R84886(ByVal SourceWindow As WeltaRia.AWindow, ByVal wrapProps As WrapInfo_WNF, ByVal winProps As WindowInfo_WNF, ByVal wsProps As WindowSetInfo_WNF)
         ' Glass Purchasing is always shown here, because the caller has already checked the
         ' glazing.
         Dim a As Boolean = True

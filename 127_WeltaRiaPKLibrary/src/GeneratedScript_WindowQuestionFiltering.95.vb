@@ -8,7 +8,6 @@ Imports ZALDETIA.PK10.D591
 Imports ZALDETIA.PK3.D591
 Imports WeltaRia.TableAccessDescription
 Imports WeltaRia.DBEngine
-Imports ItemInfo = System.Collections.Generic.Dictionary(Of String, WeltaRia.Pair(Of WeltaRia.Question, System.Collections.Generic.Dictionary(Of String, WeltaRia.QuestionAnswer)))
 Partial Public Class GeneratedScript_WindowQuestionFiltering
     Inherits NonCS_WindowQuestionFiltering
 

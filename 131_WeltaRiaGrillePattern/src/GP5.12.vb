@@ -477,13 +477,13 @@ Partial Public Class GP5 : Inherits clsGrillePattern
 
         Else
             ' Math.Round rounds halves to even, so 2.5 gives 2 and 3.5 gives 4.
-            NumberWide = Round(oglass.Questions.Item("Number Wide").CurrentFloatValue)
-            NumberHigh = Round(oglass.Questions.Item("Number High").CurrentFloatValue)
+            NumberWide = Math.Round(oglass.Questions.Item("Number Wide").CurrentFloatValue)
+            NumberHigh = Math.Round(oglass.Questions.Item("Number High").CurrentFloatValue)
 
-            Ladder.Head = Round(oglass.Questions.Item("Ladder Count Head").CurrentFloatValue)
-            Ladder.Sill = Round(oglass.Questions.Item("Ladder Count Sill").CurrentFloatValue)
-            Ladder.LeftSide = Round(oglass.Questions.Item("Ladder Count Left").CurrentFloatValue)
-            Ladder.RightSide = Round(oglass.Questions.Item("Ladder Count Right").CurrentFloatValue)
+            Ladder.Head = Math.Round(oglass.Questions.Item("Ladder Count Head").CurrentFloatValue)
+            Ladder.Sill = Math.Round(oglass.Questions.Item("Ladder Count Sill").CurrentFloatValue)
+            Ladder.LeftSide = Math.Round(oglass.Questions.Item("Ladder Count Left").CurrentFloatValue)
+            Ladder.RightSide = Math.Round(oglass.Questions.Item("Ladder Count Right").CurrentFloatValue)
 
             ' When the answer counts bars, lites are one more than bars: 2 bars wide gives 3
             ' lites wide.
@@ -695,7 +695,7 @@ Partial Public Class GP5 : Inherits clsGrillePattern
             Case RoundTypes.Tolerance
                 ' Third argument 0 is MidpointRounding.ToEven, so 1.125 to 2 places gives
                 ' 1.12. The digit count must be 0 to 15 or Math.Round throws.
-                oglass.Questions("Corner DLO").CurrentFloatValue = Round(oglass.Questions("Corner DLO").CurrentFloatValue, JoineryI.RoundCornerDLOTol, 0)
+                oglass.Questions("Corner DLO").CurrentFloatValue = ZALDETIA.CommonLibrary.GeneralMath.Round(oglass.Questions("Corner DLO").CurrentFloatValue, JoineryI.RoundCornerDLOTol, 0)
         End Select
 
         If JoineryI.MinPrairieCraftsmanSize > 0 Then

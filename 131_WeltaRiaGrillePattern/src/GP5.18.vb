@@ -194,10 +194,10 @@ Partial Public Class GP5
     ''' width-offset segment. Negative offsets give the first outline and width minus offset the
     ''' second. When ISSurround is passed, it can also return the surround boundary through it.
     ''' </summary>
-    Private Function DrawSurround(ByVal oSegList As SegmentList, ByVal Shape As WeltaRia.GrillePattern.WindowTypes, _
+    Private Function DrawSurround(ByVal oSegList As SegmentList, ByVal Shape As WindowTypes, _
                        ByVal SurroundSillOffset As Single, ByVal SurroundSideOffset As Single, ByVal SurroundHeadOffset As Single, _
                        ByVal SurroundSillWidth As Single, ByVal SurroundSideWidth As Single, ByVal SurroundHeadWidth As Single, _
-                       Optional ByRef ISSurround As SegmentList = Nothing) As WeltaRia.GrillePattern.GrilleBarList
+                       Optional ByRef ISSurround As SegmentList = Nothing) As GrilleBarList
         Dim oOSSegs() As CompSegment
         Dim oISSegs() As CompSegment
         Dim clCurrentSettings As CompSettings
@@ -440,7 +440,7 @@ Partial Public Class GP5
     ''' or side orientations by shape and segment count. Shapes or counts not listed keep the
     ''' default Orientation.
     ''' </summary>
-    Private Function GetCompSegments(ByVal oSegList As SegmentList, ByVal SegShape As WeltaRia.GrillePattern.WindowTypes, ByVal ShapeFacing As FacingTypes) As CompSegment()
+    Private Function GetCompSegments(ByVal oSegList As SegmentList, ByVal SegShape As WindowTypes, ByVal ShapeFacing As FacingTypes) As CompSegment()
         ' An upper bound of Count - 1 makes exactly Count elements, so an empty list gives an
         ' empty array.
         Dim segA(oSegList.Count - 1) As CompSegment

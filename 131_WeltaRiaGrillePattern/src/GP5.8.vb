@@ -5,7 +5,7 @@ Imports WeltaRia.Utilities
 Imports WeltaRia
 
 Partial Public Class GP5
-    Inherits WeltaRia.GrillePattern.clsGrillePattern
+    Inherits clsGrillePattern
 
 
 #Region "GrillePatternXX --Sub Procedures --Getting the DOHeight"

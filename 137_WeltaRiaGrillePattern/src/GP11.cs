@@ -883,7 +883,7 @@ namespace WeltaRia.GrillePattern
 				// object. A glass not found in the list gives whatever index IndexOf returns for a
 				// missing item (-1 for standard lists). Conversions.ToBoolean uses Visual Basic
 				// conversion rules, so numeric and string results such as "True" are accepted.
-				return Conversions.ToBoolean(LibraryObject.RunFunction("GetGrillePatternStandardNum", this, glass.IndexOf(oGlass)));
+				return Conversions.ToBoolean(LibraryObject.RunFunction("GetGrillePatternStandardNum", new object[] { this, glass.IndexOf(oGlass) }));
 			}
 			else
 			{

@@ -11,7 +11,7 @@ Partial Public Class NonCS_DrawingLogic
                                              ByVal radiusComponents As IList(Of RadiusComponent), _
                                              ByVal lineLocation As VerticalDimensionLocations, _
                                              ByVal pointLocation As DimensionLineMeasurementPointLocation _
-                                            ) As ZALDETIA.CommonLibrary.PointD
+                                            ) As PointD
         ' Returns the lowest or highest point on the requested side, or PointD.Empty when no
         ' component yields one.
         Dim pointToReturn As ZALDETIA.CommonLibrary.PointD = PointD.Empty

@@ -460,6 +460,13 @@ Partial Public Class NonCS_DrawingLogic : Inherits VSAPKLibrary
         End Sub
     End Class
 
+    ' The condition that GetDetailDrawings' custom hook (CustomCondition) takes; declared nowhere, written as its siblings.
+    Protected Class CustomGetDetailDrawingsConditionParam : Inherits CustomWindowDrawingFunctionParam
+        Public Sub New(ByVal SourceWindow As AWindow, ByVal DrawingInfo As DrawingInformation)
+            MyBase.New(SourceWindow, DrawingInfo)
+        End Sub
+    End Class
+
     Protected Class CustomGetParametersValueParam : Inherits CustomWindowDrawingFunctionParam
         Public Sub New(ByVal SourceWindow As AWindow, ByVal DrawingInfo As DrawingInformation)
             MyBase.New(SourceWindow, DrawingInfo)

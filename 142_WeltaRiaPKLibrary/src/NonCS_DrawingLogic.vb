@@ -310,13 +310,13 @@ Partial Public Class NonCS_DrawingLogic
                 mesh.ImageRelativePath = DataAccess.ConfiguratorImagesRelativePath
 
                 'Fill the Mesh with TextureCoordinate Information...
-                mesh.TextureCoordinates = New List(Of Point)(grilleBar.RelativeTextureCoordinates.Count)
+                mesh.TextureCoordinates = New List(Of System.Windows.Point)(grilleBar.RelativeTextureCoordinates.Count)
                 For Each relCoord In grilleBar.RelativeTextureCoordinates
                     ' Relative coordinates are divided by the texture size to get 0..1 texture
                     ' space, e.g. (150, 40) on a 300 x 80 texture gives (0.5, 0.5). The width and
                     ' height are checked to be greater than zero above, so these divisions never
                     ' divide by zero.
-                    mesh.TextureCoordinates.Add(New Point(relCoord.X / textureWidth, relCoord.Y / textureHeight))
+                    mesh.TextureCoordinates.Add(New System.Windows.Point(relCoord.X / textureWidth, relCoord.Y / textureHeight))
                 Next
 
                 'Add this Mesh to the layer...

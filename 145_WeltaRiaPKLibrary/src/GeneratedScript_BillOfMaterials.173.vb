@@ -23,28 +23,28 @@ Partial Public Class GeneratedScript_BillOfMaterials
         oRule.SetMainProperties(90493, 0, 0, 0, 0, 0)
         ' Clear, Grey and Bronze all give the code "Clear", so tint is not carried into the
         ' result.
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "Clear" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "Grey" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "Bronze") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "Clear" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "Grey" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "Bronze") Then
             rc = GetWindowInstructionValue_Case1134_R90493(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         oRule.SetMainProperties(90504, 0, 0, 0, 0, 0)
         ' LowE-PLUS and Prime LowE both give "LowE Di89".
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "LowE-PLUS" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "Prime LowE") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "LowE-PLUS" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "Prime LowE") Then
             rc = GetWindowInstructionValue_Case1134_R90504(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         oRule.SetMainProperties(90502, 0, 0, 0, 0, 0)
         ' All four Low-E/Argon answers give "LowE", whether plain, tinted or V-Groove.
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "Low-E/Argon" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "Grey, Low-E/Argon" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "Bronze, Low-E/Argon" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "V-Groove, Low-E/Argon") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "Low-E/Argon" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "Grey, Low-E/Argon" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "Bronze, Low-E/Argon" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "V-Groove, Low-E/Argon") Then
             rc = GetWindowInstructionValue_Case1134_R90502(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         oRule.SetMainProperties(90575, 0, 0, 0, 0, 0)
         ' The literal is compared as written, including "TIlt". Editing its spelling changes which
         ' stored answers match.
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "Internal Blinds (Raise/Lower, TIlt)") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "Internal Blinds (Raise/Lower, TIlt)") Then
             rc = GetWindowInstructionValue_Case1134_R90575(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         oRule.SetMainProperties(90577, 0, 0, 0, 0, 0)
         ' Custom gives the code "CUSTOM-N/A".
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "Custom") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "Custom") Then
             rc = GetWindowInstructionValue_Case1134_R90577(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         ' If no test matched, this is the caller's incoming value, which acts as the fallback.
@@ -126,23 +126,23 @@ Partial Public Class GeneratedScript_BillOfMaterials
     Private Function GetWindowInstructionValue_Case1134_R90499(ByVal AssemblyID As Integer, ByVal InstructionID As Integer, ByVal rc As String, ByVal oRule As NonCS_BillOfMaterials.BOMRule, ByVal winProps As WindowInfo_WNAIV1134, ByVal oAttributes As NonCS_BillOfMaterials.BOMLookupRoutineAttributes) As String
         oRule.SetMainProperties(90501, 0, 0, 0, 0, 0)
         ' As in R90497, all three tints collapse to "Clear".
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "Clear" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "Grey" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "Bronze") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "Clear" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "Grey" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "Bronze") Then
             rc = GetWindowInstructionValue_Case1134_R90501(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         oRule.SetMainProperties(90507, 0, 0, 0, 0, 0)
         ' Only the plain "Low-E/Argon" answer maps here. "Grey, Low-E/Argon" and the other
         ' variants do not.
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "Low-E/Argon") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "Low-E/Argon") Then
             rc = GetWindowInstructionValue_Case1134_R90507(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         oRule.SetMainProperties(90506, 0, 0, 0, 0, 0)
         ' Prime LowE alone gives "LowE Di89". LowE-PLUS is not tested in this method.
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "Prime LowE") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "Prime LowE") Then
             rc = GetWindowInstructionValue_Case1134_R90506(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         oRule.SetMainProperties(90582, 0, 0, 0, 0, 0)
         ' Custom gives "CUSTOM-N/A", logged under 90583.
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV3_Glass_GlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glass Type")) = "Custom") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV3_Glass_GlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV3_Glass_GlassTypeAnswer, RuleSections.rsGlass, "Glass", "Glass Type")) = "Custom") Then
             rc = GetWindowInstructionValue_Case1134_R90582(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         Return rc
@@ -233,7 +233,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         oRule.SetMainProperties(90511, 0, 0, 0, 0, 0)
         ' "Thermo Exterior & Interior" is also in the interior list in R90510. For that method,
         ' when both name conditions hold, the interior result replaces this one.
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV2_Glass_GlazingMethodAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV2_Glass_GlazingMethodAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glazing Method")) = "Thermo Exterior Single Interior" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV2_Glass_GlazingMethodAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV2_Glass_GlazingMethodAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glazing Method")) = "Thermo Exterior & Interior" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV2_Glass_GlazingMethodAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV2_Glass_GlazingMethodAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glazing Method")) = "Exterior Set Only, Thermo") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV2_Glass_GlazingMethodAnswer", RuleVariableTypes.RCV_String, winProps.QV2_Glass_GlazingMethodAnswer, RuleSections.rsGlass, "Glass", "Glazing Method")) = "Thermo Exterior Single Interior" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV2_Glass_GlazingMethodAnswer", RuleVariableTypes.RCV_String, winProps.QV2_Glass_GlazingMethodAnswer, RuleSections.rsGlass, "Glass", "Glazing Method")) = "Thermo Exterior & Interior" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV2_Glass_GlazingMethodAnswer", RuleVariableTypes.RCV_String, winProps.QV2_Glass_GlazingMethodAnswer, RuleSections.rsGlass, "Glass", "Glazing Method")) = "Exterior Set Only, Thermo") Then
             rc = GetWindowInstructionValue_Case1134_R90511(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         Return rc
@@ -246,18 +246,18 @@ Partial Public Class GeneratedScript_BillOfMaterials
     Private Function GetWindowInstructionValue_Case1134_R90511(ByVal AssemblyID As Integer, ByVal InstructionID As Integer, ByVal rc As String, ByVal oRule As NonCS_BillOfMaterials.BOMRule, ByVal winProps As WindowInfo_WNAIV1134, ByVal oAttributes As NonCS_BillOfMaterials.BOMLookupRoutineAttributes) As String
         oRule.SetMainProperties(90513, 0, 0, 0, 0, 0)
         ' LowE-PLUS on the exterior panel gives "LowE Di89", logged under 90490.
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV4_Glass_ExteriorPanelGlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV4_Glass_ExteriorPanelGlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Exterior Panel Glass Type")) = "LowE-PLUS") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV4_Glass_ExteriorPanelGlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV4_Glass_ExteriorPanelGlassTypeAnswer, RuleSections.rsGlass, "Glass", "Exterior Panel Glass Type")) = "LowE-PLUS") Then
             rc = GetWindowInstructionValue_Case1134_R90513(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         oRule.SetMainProperties(90514, 0, 0, 0, 0, 0)
         ' Every Low-E/Argon variant gives "LowE". The order of the listed tints does not matter.
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV4_Glass_ExteriorPanelGlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV4_Glass_ExteriorPanelGlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Exterior Panel Glass Type")) = "Low-E/Argon" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV4_Glass_ExteriorPanelGlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV4_Glass_ExteriorPanelGlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Exterior Panel Glass Type")) = "Bronze, Low-E/Argon" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV4_Glass_ExteriorPanelGlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV4_Glass_ExteriorPanelGlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Exterior Panel Glass Type")) = "Grey, Low-E/Argon" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV4_Glass_ExteriorPanelGlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV4_Glass_ExteriorPanelGlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Exterior Panel Glass Type")) = "V-Groove, Low-E/Argon") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV4_Glass_ExteriorPanelGlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV4_Glass_ExteriorPanelGlassTypeAnswer, RuleSections.rsGlass, "Glass", "Exterior Panel Glass Type")) = "Low-E/Argon" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV4_Glass_ExteriorPanelGlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV4_Glass_ExteriorPanelGlassTypeAnswer, RuleSections.rsGlass, "Glass", "Exterior Panel Glass Type")) = "Bronze, Low-E/Argon" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV4_Glass_ExteriorPanelGlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV4_Glass_ExteriorPanelGlassTypeAnswer, RuleSections.rsGlass, "Glass", "Exterior Panel Glass Type")) = "Grey, Low-E/Argon" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV4_Glass_ExteriorPanelGlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV4_Glass_ExteriorPanelGlassTypeAnswer, RuleSections.rsGlass, "Glass", "Exterior Panel Glass Type")) = "V-Groove, Low-E/Argon") Then
             rc = GetWindowInstructionValue_Case1134_R90514(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         oRule.SetMainProperties(90515, 0, 0, 0, 0, 0)
         ' A clear exterior panel gives upper-case "CLEAR", unlike the "Clear" from the overall
         ' glass type rules.
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV4_Glass_ExteriorPanelGlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV4_Glass_ExteriorPanelGlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Exterior Panel Glass Type")) = "Clear") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV4_Glass_ExteriorPanelGlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV4_Glass_ExteriorPanelGlassTypeAnswer, RuleSections.rsGlass, "Glass", "Exterior Panel Glass Type")) = "Clear") Then
             rc = GetWindowInstructionValue_Case1134_R90515(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         Return rc
@@ -306,7 +306,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
     ''' </summary>
     Private Function GetWindowInstructionValue_Case1134_R90510(ByVal AssemblyID As Integer, ByVal InstructionID As Integer, ByVal rc As String, ByVal oRule As NonCS_BillOfMaterials.BOMRule, ByVal winProps As WindowInfo_WNAIV1134, ByVal oAttributes As NonCS_BillOfMaterials.BOMLookupRoutineAttributes) As String
         oRule.SetMainProperties(90512, 0, 0, 0, 0, 0)
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV2_Glass_GlazingMethodAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV2_Glass_GlazingMethodAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glazing Method")) = "Thermo Exterior & Interior" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV2_Glass_GlazingMethodAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV2_Glass_GlazingMethodAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Glazing Method")) = "Interior Set Only, Thermo") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV2_Glass_GlazingMethodAnswer", RuleVariableTypes.RCV_String, winProps.QV2_Glass_GlazingMethodAnswer, RuleSections.rsGlass, "Glass", "Glazing Method")) = "Thermo Exterior & Interior" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV2_Glass_GlazingMethodAnswer", RuleVariableTypes.RCV_String, winProps.QV2_Glass_GlazingMethodAnswer, RuleSections.rsGlass, "Glass", "Glazing Method")) = "Interior Set Only, Thermo") Then
             rc = GetWindowInstructionValue_Case1134_R90512(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         Return rc
@@ -319,19 +319,19 @@ Partial Public Class GeneratedScript_BillOfMaterials
     Private Function GetWindowInstructionValue_Case1134_R90512(ByVal AssemblyID As Integer, ByVal InstructionID As Integer, ByVal rc As String, ByVal oRule As NonCS_BillOfMaterials.BOMRule, ByVal winProps As WindowInfo_WNAIV1134, ByVal oAttributes As NonCS_BillOfMaterials.BOMLookupRoutineAttributes) As String
         oRule.SetMainProperties(90517, 0, 0, 0, 0, 0)
         ' A clear interior panel gives upper-case "CLEAR", logged under 90494.
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV5_Glass_InteriorPanelGlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV5_Glass_InteriorPanelGlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Interior Panel Glass Type")) = "Clear") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV5_Glass_InteriorPanelGlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV5_Glass_InteriorPanelGlassTypeAnswer, RuleSections.rsGlass, "Glass", "Interior Panel Glass Type")) = "Clear") Then
             rc = GetWindowInstructionValue_Case1134_R90517(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         oRule.SetMainProperties(90520, 0, 0, 0, 0, 0)
         ' All four Low-E/Argon interior variants give "LowE", logged under 90521.
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV5_Glass_InteriorPanelGlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV5_Glass_InteriorPanelGlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Interior Panel Glass Type")) = "Low-E/Argon" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV5_Glass_InteriorPanelGlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV5_Glass_InteriorPanelGlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Interior Panel Glass Type")) = "Grey, Low-E/Argon" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV5_Glass_InteriorPanelGlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV5_Glass_InteriorPanelGlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Interior Panel Glass Type")) = "Bronze, Low-E/Argon" OrElse CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV5_Glass_InteriorPanelGlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV5_Glass_InteriorPanelGlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Interior Panel Glass Type")) = "V-Groove, Low-E/Argon") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV5_Glass_InteriorPanelGlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV5_Glass_InteriorPanelGlassTypeAnswer, RuleSections.rsGlass, "Glass", "Interior Panel Glass Type")) = "Low-E/Argon" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV5_Glass_InteriorPanelGlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV5_Glass_InteriorPanelGlassTypeAnswer, RuleSections.rsGlass, "Glass", "Interior Panel Glass Type")) = "Grey, Low-E/Argon" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV5_Glass_InteriorPanelGlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV5_Glass_InteriorPanelGlassTypeAnswer, RuleSections.rsGlass, "Glass", "Interior Panel Glass Type")) = "Bronze, Low-E/Argon" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV5_Glass_InteriorPanelGlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV5_Glass_InteriorPanelGlassTypeAnswer, RuleSections.rsGlass, "Glass", "Interior Panel Glass Type")) = "V-Groove, Low-E/Argon") Then
             rc = GetWindowInstructionValue_Case1134_R90520(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         oRule.SetMainProperties(90518, 0, 0, 0, 0, 0)
         ' Here LowE-PLUS is tested last, whereas the exterior mapping tests it first. Because it
         ' compares a different literal, moving it does not change which branch fires when the
         ' answer reads the same in each test.
-        If (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV5_Glass_InteriorPanelGlassTypeAnswer", NonCS_BillOfMaterials.RuleVariableTypes.RCV_String, winProps.QV5_Glass_InteriorPanelGlassTypeAnswer, NonCS_BillOfMaterials.RuleSections.rsGlass, "Glass", "Interior Panel Glass Type")) = "LowE-PLUS") Then
+        If (CSRuleVariableValue(oRule, New RuleVariable("QV5_Glass_InteriorPanelGlassTypeAnswer", RuleVariableTypes.RCV_String, winProps.QV5_Glass_InteriorPanelGlassTypeAnswer, RuleSections.rsGlass, "Glass", "Interior Panel Glass Type")) = "LowE-PLUS") Then
             rc = GetWindowInstructionValue_Case1134_R90518(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
         Return rc

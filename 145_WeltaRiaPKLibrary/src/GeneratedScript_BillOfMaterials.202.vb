@@ -25,15 +25,15 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' belongs to.
         oRule.SetMainProperties(62859, 0, 0, 0, 0, 0)
         If (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer", RuleVariableTypes.VariableTypeQuestion _
-                                                , winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) = "1/2 Lite") OrElse (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer" _
-                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) = "3/4 Lite") OrElse (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer" _
-                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) = "53") OrElse (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer" _
-                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) = "64") OrElse (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer" _
-                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) = "Other") Then
             rc = GetWindowInstructionValue_Case718_R62859(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes _
                                )
@@ -42,15 +42,15 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' Every comparison uses <> joined by AndAlso, so any answer outside the five values
         ' above, an empty answer included, takes this branch.
         If (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer", RuleVariableTypes.VariableTypeQuestion _
-                                                , winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) <> "1/2 Lite") AndAlso (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer" _
-                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) <> "3/4 Lite") AndAlso (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer" _
-                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) <> "53") AndAlso (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer" _
-                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) <> "64") AndAlso (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer" _
-                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) <> "Other") Then
             rc = GetWindowInstructionValue_Case718_R62861(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes _
                                )
@@ -314,30 +314,30 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' 62870 before the complementary test below.
         oRule.SetMainProperties(62868, 0, 0, 0, 0, 0)
         If (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer", RuleVariableTypes.VariableTypeQuestion _
-                                                , winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) = "1/2 Lite") OrElse (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer" _
-                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) = "3/4 Lite") OrElse (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer" _
-                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) = "53") OrElse (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer" _
-                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) = "64") OrElse (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer" _
-                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) = "Other") Then
             rc = GetWindowInstructionValue_Case719_R62868(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes _
                                )
         End If
         oRule.SetMainProperties(62870, 0, 0, 0, 0, 0)
         If (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer", RuleVariableTypes.VariableTypeQuestion _
-                                                , winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) <> "1/2 Lite") AndAlso (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer" _
-                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) <> "3/4 Lite") AndAlso (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer" _
-                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) <> "53") AndAlso (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer" _
-                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) <> "64") AndAlso (CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_DirectSetSideliteOptionsAnswer" _
-                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, PKSubs.RuleSections.Window, "Unit Type" _
+                                                , RuleVariableTypes.VariableTypeQuestion, winProps.QV2_UnitType_DirectSetSideliteOptionsAnswer, RuleSections.Window, "Unit Type" _
                                                 , "Direct Set Sidelite Options")) <> "Other") Then
             rc = GetWindowInstructionValue_Case719_R62870(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes _
                                )

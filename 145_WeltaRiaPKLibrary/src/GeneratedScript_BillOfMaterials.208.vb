@@ -19,7 +19,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' This rule and the next test the same Interior Frame Material answer with opposite
         ' comparisons (<> and =). The frame-material default is therefore WD or PVC before the
         ' assembly-specific rules run.
-        If CSRuleVariableValue(oRule, New RuleVariable("QV2_Frame_InteriorFrameMaterialAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winProps.QV2_Frame_InteriorFrameMaterialAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Frame", "Interior Frame Material")) <> "PVC Capped Inside" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV2_Frame_InteriorFrameMaterialAnswer", RuleVariableTypes.Answer, winProps.QV2_Frame_InteriorFrameMaterialAnswer, RuleSections.Condition, "Frame", "Interior Frame Material")) <> "PVC Capped Inside" Then
             Buffer = "WD"
             rc = Buffer
 
@@ -29,7 +29,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         '----List Rule # R66006----Identifier Rule # 72677----
         oRule.SetMainProperties(72677, 49, 232, 0, 0, 0)
 
-        If CSRuleVariableValue(oRule, New RuleVariable("QV2_Frame_InteriorFrameMaterialAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winProps.QV2_Frame_InteriorFrameMaterialAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Frame", "Interior Frame Material")) = "PVC Capped Inside" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV2_Frame_InteriorFrameMaterialAnswer", RuleVariableTypes.Answer, winProps.QV2_Frame_InteriorFrameMaterialAnswer, RuleSections.Condition, "Frame", "Interior Frame Material")) = "PVC Capped Inside" Then
             Buffer = "PVC"
             rc = Buffer
 
@@ -134,7 +134,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
         ' Base code W141 for unpainted or exterior-only paint. The next rule can replace it when
         ' the frame options colour is Cream White.
-        If CSRuleVariableValue(oRule, New RuleVariable("QV2_ColorFinish_PaintAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV2_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Paint")) = "No" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV2_ColorFinish_PaintAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV2_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Paint")) = "Exterior" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV2_ColorFinish_PaintAnswer", RuleVariableTypes.Answer, winprops.QV2_ColorFinish_PaintAnswer, RuleSections.Condition, "Color / Finish", "Paint")) = "No" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV2_ColorFinish_PaintAnswer", RuleVariableTypes.Answer, winprops.QV2_ColorFinish_PaintAnswer, RuleSections.Condition, "Color / Finish", "Paint")) = "Exterior" Then
             Buffer = "W141"
             rc = Buffer
 
@@ -148,7 +148,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' In VB, AndAlso binds tighter than OrElse, so this reads (Cream White AndAlso Paint = No)
         ' OrElse (Cream White AndAlso Paint = Exterior). Example: Cream White with Paint =
         ' Exterior first gets W141 above, then W137 here.
-        If CSRuleVariableValue(oRule, New RuleVariable("QV3_ColorFinish_FrameOptionsColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV3_ColorFinish_FrameOptionsColorAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Frame Options Color")) = "Cream White (#137)" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV2_ColorFinish_PaintAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV2_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Paint")) = "No" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV3_ColorFinish_FrameOptionsColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV3_ColorFinish_FrameOptionsColorAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Frame Options Color")) = "Cream White (#137)" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV2_ColorFinish_PaintAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV2_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Paint")) = "Exterior" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV3_ColorFinish_FrameOptionsColorAnswer", RuleVariableTypes.Answer, winprops.QV3_ColorFinish_FrameOptionsColorAnswer, RuleSections.Condition, "Color / Finish", "Frame Options Color")) = "Cream White (#137)" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV2_ColorFinish_PaintAnswer", RuleVariableTypes.Answer, winprops.QV2_ColorFinish_PaintAnswer, RuleSections.Condition, "Color / Finish", "Paint")) = "No" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV3_ColorFinish_FrameOptionsColorAnswer", RuleVariableTypes.Answer, winprops.QV3_ColorFinish_FrameOptionsColorAnswer, RuleSections.Condition, "Color / Finish", "Frame Options Color")) = "Cream White (#137)" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV2_ColorFinish_PaintAnswer", RuleVariableTypes.Answer, winprops.QV2_ColorFinish_PaintAnswer, RuleSections.Condition, "Color / Finish", "Paint")) = "Exterior" Then
             Buffer = "W137"
             rc = Buffer
 
@@ -159,14 +159,14 @@ Partial Public Class GeneratedScript_BillOfMaterials
         '----List Rule # R68984----Identifier Rule # 10995----
         oRule.SetMainProperties(10995, 0, 264, 0, 0, 0)
 
-        If CSRuleVariableValue(oRule, New RuleVariable("QV2_ColorFinish_PaintAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV2_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Same)" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV2_ColorFinish_PaintAnswer", RuleVariableTypes.Answer, winprops.QV2_ColorFinish_PaintAnswer, RuleSections.Condition, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Same)" Then
 
             ' The second lookup identifier (88) is the same table id passed as "88" to
             ' LookupAttribute below. Keep the two in step if either changes.
             oRule.SetLookupProperties(68, 88, "Paint Color")
 
             'Identify Value
-            NullString = CSRuleVariableValue(oRule, New RuleVariable("QV4_ColorFinish_PaintColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV4_ColorFinish_PaintColorAnswer, NonCS_BillOfMaterials.RuleSections.Value, "Color / Finish", "Paint Color"))
+            NullString = CSRuleVariableValue(oRule, New RuleVariable("QV4_ColorFinish_PaintColorAnswer", RuleVariableTypes.Answer, winprops.QV4_ColorFinish_PaintColorAnswer, RuleSections.Value, "Color / Finish", "Paint Color"))
 
             'Lookup Attribute with the identified value
             Buffer = DataAccess.LookupAttribute(NullString, String.Empty, String.Empty, "88")
@@ -180,12 +180,12 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
         ' Only for paint that differs inside and out with a single interior colour. The code is
         ' looked up in table 89 using the Interior Color answer.
-        If CSRuleVariableValue(oRule, New RuleVariable("QV5_ColorFinish_InteriorPaintColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV5_ColorFinish_InteriorPaintColorAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Interior Paint Color")) = "Interior painted all same color" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV2_ColorFinish_PaintAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV2_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Different)" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV5_ColorFinish_InteriorPaintColorAnswer", RuleVariableTypes.Answer, winprops.QV5_ColorFinish_InteriorPaintColorAnswer, RuleSections.Condition, "Color / Finish", "Interior Paint Color")) = "Interior painted all same color" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV2_ColorFinish_PaintAnswer", RuleVariableTypes.Answer, winprops.QV2_ColorFinish_PaintAnswer, RuleSections.Condition, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Different)" Then
 
             oRule.SetLookupProperties(69, 89, "Paint Interior Color")
 
             'Identify Value
-            NullString = CSRuleVariableValue(oRule, New RuleVariable("QV6_ColorFinish_InteriorColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV6_ColorFinish_InteriorColorAnswer, NonCS_BillOfMaterials.RuleSections.Value, "Color / Finish", "Interior Color"))
+            NullString = CSRuleVariableValue(oRule, New RuleVariable("QV6_ColorFinish_InteriorColorAnswer", RuleVariableTypes.Answer, winprops.QV6_ColorFinish_InteriorColorAnswer, RuleSections.Value, "Color / Finish", "Interior Color"))
 
             'Lookup Attribute with the identified value
             Buffer = DataAccess.LookupAttribute(NullString, String.Empty, String.Empty, "89")
@@ -197,14 +197,14 @@ Partial Public Class GeneratedScript_BillOfMaterials
         '----List Rule # R68987----Identifier Rule # 11001----
         oRule.SetMainProperties(11001, 0, 264, 0, 0, 0)
 
-        If CSRuleVariableValue(oRule, New RuleVariable("QV5_ColorFinish_InteriorPaintColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV5_ColorFinish_InteriorPaintColorAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Interior Paint Color")) = "Interior painted different colors" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV2_ColorFinish_PaintAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV2_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Different)" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV5_ColorFinish_InteriorPaintColorAnswer", RuleVariableTypes.Answer, winprops.QV5_ColorFinish_InteriorPaintColorAnswer, RuleSections.Condition, "Color / Finish", "Interior Paint Color")) = "Interior painted different colors" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV2_ColorFinish_PaintAnswer", RuleVariableTypes.Answer, winprops.QV2_ColorFinish_PaintAnswer, RuleSections.Condition, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Different)" Then
 
             ' Table 85 here is keyed by the Interior Frame Paint Colors answer, not the Interior
             ' Color answer used by the previous rule.
             oRule.SetLookupProperties(65, 85, "Paint Interior Frame Color Code")
 
             'Identify Value
-            NullString = CSRuleVariableValue(oRule, New RuleVariable("QV7_ColorFinish_InteriorFramePaintColorsAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV7_ColorFinish_InteriorFramePaintColorsAnswer, NonCS_BillOfMaterials.RuleSections.Value, "Color / Finish", "Interior Frame Paint Colors"))
+            NullString = CSRuleVariableValue(oRule, New RuleVariable("QV7_ColorFinish_InteriorFramePaintColorsAnswer", RuleVariableTypes.Answer, winprops.QV7_ColorFinish_InteriorFramePaintColorsAnswer, RuleSections.Value, "Color / Finish", "Interior Frame Paint Colors"))
 
             'Lookup Attribute with the identified value
             Buffer = DataAccess.LookupAttribute(NullString, String.Empty, String.Empty, "85")
@@ -220,7 +220,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' Runs after rule 11001, so with White (#141) frame options and an interior frame of No
         ' Paint, W141 replaces the code looked up from table 85. The Paint answer is not tested in
         ' this rule.
-        If CSRuleVariableValue(oRule, New RuleVariable("QV3_ColorFinish_FrameOptionsColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV3_ColorFinish_FrameOptionsColorAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Frame Options Color")) = "White (#141)" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_ColorFinish_InteriorPaintColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV5_ColorFinish_InteriorPaintColorAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Interior Paint Color")) = "Interior painted different colors" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV7_ColorFinish_InteriorFramePaintColorsAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV7_ColorFinish_InteriorFramePaintColorsAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Interior Frame Paint Colors")) = "No Paint" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV3_ColorFinish_FrameOptionsColorAnswer", RuleVariableTypes.Answer, winprops.QV3_ColorFinish_FrameOptionsColorAnswer, RuleSections.Condition, "Color / Finish", "Frame Options Color")) = "White (#141)" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_ColorFinish_InteriorPaintColorAnswer", RuleVariableTypes.Answer, winprops.QV5_ColorFinish_InteriorPaintColorAnswer, RuleSections.Condition, "Color / Finish", "Interior Paint Color")) = "Interior painted different colors" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV7_ColorFinish_InteriorFramePaintColorsAnswer", RuleVariableTypes.Answer, winprops.QV7_ColorFinish_InteriorFramePaintColorsAnswer, RuleSections.Condition, "Color / Finish", "Interior Frame Paint Colors")) = "No Paint" Then
             Buffer = "W141"
             rc = Buffer
 
@@ -232,7 +232,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         oRule.SetMainProperties(62027, 0, 264, 0, 0, 0)
 
         ' Same override as the previous rule for Cream White (#137) frame options, giving W137.
-        If CSRuleVariableValue(oRule, New RuleVariable("QV3_ColorFinish_FrameOptionsColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV3_ColorFinish_FrameOptionsColorAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Frame Options Color")) = "Cream White (#137)" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_ColorFinish_InteriorPaintColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV5_ColorFinish_InteriorPaintColorAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Interior Paint Color")) = "Interior painted different colors" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV7_ColorFinish_InteriorFramePaintColorsAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Answer, winprops.QV7_ColorFinish_InteriorFramePaintColorsAnswer, NonCS_BillOfMaterials.RuleSections.Condition, "Color / Finish", "Interior Frame Paint Colors")) = "No Paint" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV3_ColorFinish_FrameOptionsColorAnswer", RuleVariableTypes.Answer, winprops.QV3_ColorFinish_FrameOptionsColorAnswer, RuleSections.Condition, "Color / Finish", "Frame Options Color")) = "Cream White (#137)" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_ColorFinish_InteriorPaintColorAnswer", RuleVariableTypes.Answer, winprops.QV5_ColorFinish_InteriorPaintColorAnswer, RuleSections.Condition, "Color / Finish", "Interior Paint Color")) = "Interior painted different colors" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV7_ColorFinish_InteriorFramePaintColorsAnswer", RuleVariableTypes.Answer, winprops.QV7_ColorFinish_InteriorFramePaintColorsAnswer, RuleSections.Condition, "Color / Finish", "Interior Frame Paint Colors")) = "No Paint" Then
             Buffer = "W137"
             rc = Buffer
 

@@ -54,16 +54,16 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' Together with the nested test, 8039 writes "0" only when 21 is absent and the Door Glass
         ' Family answer is "Unanswered" (inner branch) or "No Glass" (Else branch). When 21 is
         ' present neither branch writes, and the sidelite rules below set the value.
-        If ShortDescriptionIDList.Contains(21) OrElse CSRuleVariableValue(bomRule, New WeltaRia.RuleVariable("QV2_DoorPanel_DoorGlassFamilyAnswer", _
-            WeltaRia.RuleVariableTypes.AnswerValue, iWindowInfo.QV2_DoorPanel_DoorGlassFamilyAnswer, _
-                WeltaRia.RuleSections.AllSections, "Door Panel", "Door Glass Family")) <> "No Glass" Then
+        If ShortDescriptionIDList.Contains(21) OrElse CSRuleVariableValue(bomRule, New RuleVariable("QV2_DoorPanel_DoorGlassFamilyAnswer", _
+            RuleVariableTypes.AnswerValue, iWindowInfo.QV2_DoorPanel_DoorGlassFamilyAnswer, _
+                RuleSections.AllSections, "Door Panel", "Door Glass Family")) <> "No Glass" Then
             ' Instruction 8039
             ' Src_Tbl: None
             ' AppliesWhere:
             ' Set to "0" If Door Panel Glass Family answer = No Glass or Unanswered
-            If Not ShortDescriptionIDList.Contains(21) AndAlso CSRuleVariableValue(bomRule, New WeltaRia.RuleVariable("QV2_DoorPanel_DoorGlassFamilyAnswer", _
-                    WeltaRia.RuleVariableTypes.AnswerValue, iWindowInfo.QV2_DoorPanel_DoorGlassFamilyAnswer, _
-                    WeltaRia.RuleSections.AllSections, "Door Panel", "Door Glass Family")) = "Unanswered" Then
+            If Not ShortDescriptionIDList.Contains(21) AndAlso CSRuleVariableValue(bomRule, New RuleVariable("QV2_DoorPanel_DoorGlassFamilyAnswer", _
+                    RuleVariableTypes.AnswerValue, iWindowInfo.QV2_DoorPanel_DoorGlassFamilyAnswer, _
+                    RuleSections.AllSections, "Door Panel", "Door Glass Family")) = "Unanswered" Then
                 ' Overwrites the quantity written by 7985, so 7484 then adds to "0".
                 sInstructionValue = "0"
                 AddHistoryLogEntryStandardValueRule(8039, sInstructionValue, AssemblyID, InstructionID, -1, -1, BomHistoryActions.Write, BomHistoryTargets.Instructions, "0")
@@ -85,17 +85,17 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' use Executive Panel answer and add Noble Panel QTY to Instruction Value
         bomRule.SetMainProperties(7484, 0, 233, 0, 0, 0)
         ' Runs after 8039, so a "0" written there is the base that the table quantity is added to.
-        If Not ShortDescriptionIDList.Contains(21) AndAlso CSRuleVariableValue(bomRule, New WeltaRia.RuleVariable("QV3_DoorPanel_SteelSlabStyleAnswer", _
-            WeltaRia.RuleVariableTypes.AnswerValue, iWindowInfo.QV3_DoorPanel_SteelSlabStyleAnswer, _
-                WeltaRia.RuleSections.AllSections, "Door Panel", "Steel Slab Style")) = "Executive Panel" Then
+        If Not ShortDescriptionIDList.Contains(21) AndAlso CSRuleVariableValue(bomRule, New RuleVariable("QV3_DoorPanel_SteelSlabStyleAnswer", _
+            RuleVariableTypes.AnswerValue, iWindowInfo.QV3_DoorPanel_SteelSlabStyleAnswer, _
+                RuleSections.AllSections, "Door Panel", "Steel Slab Style")) = "Executive Panel" Then
             ' The lookup table 105 set here matches the "105" passed to LookupAttribute below.
             ' Change both together.
             bomRule.SetLookupProperties(85, 105, "Noble Panel QTY - Door")
             ' Question Q4:DoorPanel.ExecutivePanel
             ' ColumnRangeAllowed: All question ranges
-            sLookupSplitAttribute = CSRuleVariableValue(bomRule, New WeltaRia.RuleVariable("QV4_DoorPanel_ExecutivePanelAnswer", _
-                WeltaRia.RuleVariableTypes.AnswerValue, iWindowInfo.QV4_DoorPanel_ExecutivePanelAnswer, _
-                    WeltaRia.RuleSections.LowerEndOfRange, "Door Panel", "Executive Panel"))
+            sLookupSplitAttribute = CSRuleVariableValue(bomRule, New RuleVariable("QV4_DoorPanel_ExecutivePanelAnswer", _
+                RuleVariableTypes.AnswerValue, iWindowInfo.QV4_DoorPanel_ExecutivePanelAnswer, _
+                    RuleSections.LowerEndOfRange, "Door Panel", "Executive Panel"))
             ' The lookup key is the lower end of the range of the Executive Panel answer.
             sLookupValue = Me.DataAccess.LookupAttribute(sLookupSplitAttribute, String.Empty, String.Empty, "105")
             ' The addition is done in Single. Example: a current value of "2" and a table value of
@@ -146,12 +146,12 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' AndAlso binds tighter than OrElse, so both halves require 21 to be present. The value
         ' becomes "0" when the Sidelite Glass Family answer is "Unanswered" or "No Glass", and it
         ' overwrites the quantity written by 45490.
-        If ShortDescriptionIDList.Contains(21) AndAlso CSRuleVariableValue(bomRule, New WeltaRia.RuleVariable("QV6_SidelitePanel_SideliteGlassFamilyAnswer", _
-            WeltaRia.RuleVariableTypes.AnswerValue, iWindowInfo.QV6_SidelitePanel_SideliteGlassFamilyAnswer, _
-                WeltaRia.RuleSections.AllSections, "Sidelite Panel", "Sidelite Glass Family")) = "Unanswered" _
-            OrElse ShortDescriptionIDList.Contains(21) AndAlso CSRuleVariableValue(bomRule, New WeltaRia.RuleVariable("QV6_SidelitePanel_SideliteGlassFamilyAnswer", _
-                WeltaRia.RuleVariableTypes.AnswerValue, iWindowInfo.QV6_SidelitePanel_SideliteGlassFamilyAnswer, _
-                WeltaRia.RuleSections.AllSections, "Sidelite Panel", "Sidelite Glass Family")) = "No Glass" Then
+        If ShortDescriptionIDList.Contains(21) AndAlso CSRuleVariableValue(bomRule, New RuleVariable("QV6_SidelitePanel_SideliteGlassFamilyAnswer", _
+            RuleVariableTypes.AnswerValue, iWindowInfo.QV6_SidelitePanel_SideliteGlassFamilyAnswer, _
+                RuleSections.AllSections, "Sidelite Panel", "Sidelite Glass Family")) = "Unanswered" _
+            OrElse ShortDescriptionIDList.Contains(21) AndAlso CSRuleVariableValue(bomRule, New RuleVariable("QV6_SidelitePanel_SideliteGlassFamilyAnswer", _
+                RuleVariableTypes.AnswerValue, iWindowInfo.QV6_SidelitePanel_SideliteGlassFamilyAnswer, _
+                RuleSections.AllSections, "Sidelite Panel", "Sidelite Glass Family")) = "No Glass" Then
             sInstructionValue = "0"
             AddHistoryLogEntryStandardValueRule(8165, sInstructionValue, AssemblyID, InstructionID, -1, -1, BomHistoryActions.Write, BomHistoryTargets.Instructions, "0")
         End If
@@ -162,17 +162,17 @@ Partial Public Class GeneratedScript_BillOfMaterials
         bomRule.SetMainProperties(8146, 0, 233, 0, 0, 0)
         ' Runs after 8165 and uses the same add-and-fallback logic as 7484, but with table 106 and
         ' the Sidelite Executive Panel answer.
-        If ShortDescriptionIDList.Contains(21) AndAlso CSRuleVariableValue(bomRule, New WeltaRia.RuleVariable("QV7_SidelitePanel_SteelSideliteStyleAnswer", _
-            WeltaRia.RuleVariableTypes.AnswerValue, iWindowInfo.QV7_SidelitePanel_SteelSideliteStyleAnswer, _
-                WeltaRia.RuleSections.AllSections, "Sidelite Panel", "Steel Sidelite Style")) = "Executive Panel" Then
+        If ShortDescriptionIDList.Contains(21) AndAlso CSRuleVariableValue(bomRule, New RuleVariable("QV7_SidelitePanel_SteelSideliteStyleAnswer", _
+            RuleVariableTypes.AnswerValue, iWindowInfo.QV7_SidelitePanel_SteelSideliteStyleAnswer, _
+                RuleSections.AllSections, "Sidelite Panel", "Steel Sidelite Style")) = "Executive Panel" Then
             ' The lookup table 106 set here matches the "106" passed to LookupAttribute below.
             ' Change both together.
             bomRule.SetLookupProperties(86, 106, "Noble Panel QTY - Sidelite")
             ' Question Q8:SidelitePanel.SideliteExecutivePanel
             ' ColumnRangeAllowed: All question ranges
-            sLookupSplitAttribute = CSRuleVariableValue(bomRule, New WeltaRia.RuleVariable("QV8_SidelitePanel_SideliteExecutivePanelAnswer", _
-                WeltaRia.RuleVariableTypes.AnswerValue, iWindowInfo.QV8_SidelitePanel_SideliteExecutivePanelAnswer, _
-                    WeltaRia.RuleSections.LowerEndOfRange, "Sidelite Panel", "Sidelite Executive Panel"))
+            sLookupSplitAttribute = CSRuleVariableValue(bomRule, New RuleVariable("QV8_SidelitePanel_SideliteExecutivePanelAnswer", _
+                RuleVariableTypes.AnswerValue, iWindowInfo.QV8_SidelitePanel_SideliteExecutivePanelAnswer, _
+                    RuleSections.LowerEndOfRange, "Sidelite Panel", "Sidelite Executive Panel"))
             sLookupValue = Me.DataAccess.LookupAttribute(sLookupSplitAttribute, String.Empty, String.Empty, "106")
             If FormatAsSingle(sInstructionValue, fLookupSplitValue1) Then
                 If FormatAsSingle(sLookupValue, fLookupSplitValue2) Then
@@ -356,9 +356,9 @@ Partial Public Class GeneratedScript_BillOfMaterials
             bomRule.SetLookupProperties(316, 363, "Noble Panel 1 Height - Door")
             ' Question Q2:DoorPanel.ExecutivePanel
             ' ColumnRangeAllowed: All question ranges
-            sLookupSplitAttribute = CSRuleVariableValue(bomRule, New WeltaRia.RuleVariable("QV2_DoorPanel_ExecutivePanelAnswer", _
-                WeltaRia.RuleVariableTypes.AnswerValue, iWindowInfo.QV2_DoorPanel_ExecutivePanelAnswer, _
-                    WeltaRia.RuleSections.LowerEndOfRange, "Door Panel", "Executive Panel"))
+            sLookupSplitAttribute = CSRuleVariableValue(bomRule, New RuleVariable("QV2_DoorPanel_ExecutivePanelAnswer", _
+                RuleVariableTypes.AnswerValue, iWindowInfo.QV2_DoorPanel_ExecutivePanelAnswer, _
+                    RuleSections.LowerEndOfRange, "Door Panel", "Executive Panel"))
             ' The key is the lower end of the range of the Executive Panel answer. The result is
             ' stored without a numeric check, so whatever LookupAttribute returns becomes the
             ' instruction value.
@@ -377,9 +377,9 @@ Partial Public Class GeneratedScript_BillOfMaterials
             bomRule.SetLookupProperties(323, 370, "Noble Panel 1 Height - Sidelite")
             ' Question Q4:SidelitePanel.SideliteExecutivePanel
             ' ColumnRangeAllowed: All question ranges
-            sLookupSplitAttribute = CSRuleVariableValue(bomRule, New WeltaRia.RuleVariable("QV4_SidelitePanel_SideliteExecutivePanelAnswer", _
-                WeltaRia.RuleVariableTypes.AnswerValue, iWindowInfo.QV4_SidelitePanel_SideliteExecutivePanelAnswer, _
-                    WeltaRia.RuleSections.LowerEndOfRange, "Sidelite Panel", "Sidelite Executive Panel"))
+            sLookupSplitAttribute = CSRuleVariableValue(bomRule, New RuleVariable("QV4_SidelitePanel_SideliteExecutivePanelAnswer", _
+                RuleVariableTypes.AnswerValue, iWindowInfo.QV4_SidelitePanel_SideliteExecutivePanelAnswer, _
+                    RuleSections.LowerEndOfRange, "Sidelite Panel", "Sidelite Executive Panel"))
             sLookupValue = Me.DataAccess.LookupAttribute(sLookupSplitAttribute, String.Empty, String.Empty, "370")
             sInstructionValue = sLookupValue
             AddHistoryLogEntryLookupTableRule(48521, sInstructionValue, AssemblyID, InstructionID, -1, -1, BomHistoryActions.Write, BomHistoryTargets.Instructions, "Noble Panel 1 Height - Sidelite")
@@ -541,9 +541,9 @@ Partial Public Class GeneratedScript_BillOfMaterials
             bomRule.SetLookupProperties(93, 113, "Noble Panel 1 Width- Door")
             ' Question Q2:DoorPanel.ExecutivePanel
             ' ColumnRangeAllowed: All question ranges
-            sLookupSplitAttribute = CSRuleVariableValue(bomRule, New WeltaRia.RuleVariable("QV2_DoorPanel_ExecutivePanelAnswer", _
-                WeltaRia.RuleVariableTypes.AnswerValue, iWindowInfo.QV2_DoorPanel_ExecutivePanelAnswer, _
-                    WeltaRia.RuleSections.LowerEndOfRange, "Door Panel", "Executive Panel"))
+            sLookupSplitAttribute = CSRuleVariableValue(bomRule, New RuleVariable("QV2_DoorPanel_ExecutivePanelAnswer", _
+                RuleVariableTypes.AnswerValue, iWindowInfo.QV2_DoorPanel_ExecutivePanelAnswer, _
+                    RuleSections.LowerEndOfRange, "Door Panel", "Executive Panel"))
             ' The key is the lower end of the range of the Executive Panel answer. The looked-up
             ' text is stored as is.
             sLookupValue = Me.DataAccess.LookupAttribute(sLookupSplitAttribute, String.Empty, String.Empty, "113")
@@ -561,9 +561,9 @@ Partial Public Class GeneratedScript_BillOfMaterials
             bomRule.SetLookupProperties(324, 371, "Noble Panel 1 Width- Sidelite")
             ' Question Q4:SidelitePanel.SideliteExecutivePanel
             ' ColumnRangeAllowed: All question ranges
-            sLookupSplitAttribute = CSRuleVariableValue(bomRule, New WeltaRia.RuleVariable("QV4_SidelitePanel_SideliteExecutivePanelAnswer", _
-                WeltaRia.RuleVariableTypes.AnswerValue, iWindowInfo.QV4_SidelitePanel_SideliteExecutivePanelAnswer, _
-                    WeltaRia.RuleSections.LowerEndOfRange, "Sidelite Panel", "Sidelite Executive Panel"))
+            sLookupSplitAttribute = CSRuleVariableValue(bomRule, New RuleVariable("QV4_SidelitePanel_SideliteExecutivePanelAnswer", _
+                RuleVariableTypes.AnswerValue, iWindowInfo.QV4_SidelitePanel_SideliteExecutivePanelAnswer, _
+                    RuleSections.LowerEndOfRange, "Sidelite Panel", "Sidelite Executive Panel"))
             sLookupValue = Me.DataAccess.LookupAttribute(sLookupSplitAttribute, String.Empty, String.Empty, "371")
             sInstructionValue = sLookupValue
             AddHistoryLogEntryLookupTableRule(48523, sInstructionValue, AssemblyID, InstructionID, -1, -1, BomHistoryActions.Write, BomHistoryTargets.Instructions, "Noble Panel 1 Width- Sidelite")

@@ -19,21 +19,21 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
         ' Series 5, 6 or 21 with any branding other than "Omega" or "Classic" gets "S---".
         Dim bAnd_59998 As Boolean = winProps.iSeriesID = 5
-        If bAnd_59998 Then bAnd_59998 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Unit Type", "Product Branding")) <> "Omega"
-        If bAnd_59998 Then bAnd_59998 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Unit Type", "Product Branding")) <> "Classic"
+        If bAnd_59998 Then bAnd_59998 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, RuleSections.Unanswered, "Unit Type", "Product Branding")) <> "Omega"
+        If bAnd_59998 Then bAnd_59998 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, RuleSections.Unanswered, "Unit Type", "Product Branding")) <> "Classic"
         Dim bOr_59997 As Boolean = bAnd_59998
         ' Each later OR branch runs only while no earlier branch matched, so the branding answer
         ' is not read again once the rule is decided.
         If Not bOr_59997 Then
             Dim bAnd_59999 As Boolean = winProps.iSeriesID = 6
-            If bAnd_59999 Then bAnd_59999 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Unit Type", "Product Branding")) <> "Omega"
-            If bAnd_59999 Then bAnd_59999 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Unit Type", "Product Branding")) <> "Classic"
+            If bAnd_59999 Then bAnd_59999 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, RuleSections.Unanswered, "Unit Type", "Product Branding")) <> "Omega"
+            If bAnd_59999 Then bAnd_59999 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, RuleSections.Unanswered, "Unit Type", "Product Branding")) <> "Classic"
             bOr_59997 = bOr_59997 OrElse bAnd_59999
         End If
         If Not bOr_59997 Then
             Dim bAnd_60000 As Boolean = winProps.iSeriesID = 21
-            If bAnd_60000 Then bAnd_60000 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Unit Type", "Product Branding")) <> "Omega"
-            If bAnd_60000 Then bAnd_60000 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Unit Type", "Product Branding")) <> "Classic"
+            If bAnd_60000 Then bAnd_60000 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, RuleSections.Unanswered, "Unit Type", "Product Branding")) <> "Omega"
+            If bAnd_60000 Then bAnd_60000 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, RuleSections.Unanswered, "Unit Type", "Product Branding")) <> "Classic"
             bOr_59997 = bOr_59997 OrElse bAnd_60000
         End If
         If bOr_59997 Then
@@ -55,31 +55,31 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' Series 5, 6 or 21 with branding exactly "Classic" or "Omega". Within those series this
         ' is the complement of rule 69994, so "S---" and "O---" never both apply.
         Dim bAnd_60001 As Boolean = winProps.iSeriesID = 5
-        If bAnd_60001 Then bAnd_60001 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Unit Type", "Product Branding")) = "Classic"
+        If bAnd_60001 Then bAnd_60001 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, RuleSections.Unanswered, "Unit Type", "Product Branding")) = "Classic"
         Dim bOr_60004 As Boolean = bAnd_60001
         If Not bOr_60004 Then
             Dim bAnd_60002 As Boolean = winProps.iSeriesID = 5
-            If bAnd_60002 Then bAnd_60002 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Unit Type", "Product Branding")) = "Omega"
+            If bAnd_60002 Then bAnd_60002 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, RuleSections.Unanswered, "Unit Type", "Product Branding")) = "Omega"
             bOr_60004 = bOr_60004 OrElse bAnd_60002
         End If
         If Not bOr_60004 Then
             Dim bAnd_60003 As Boolean = winProps.iSeriesID = 6
-            If bAnd_60003 Then bAnd_60003 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Unit Type", "Product Branding")) = "Classic"
+            If bAnd_60003 Then bAnd_60003 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, RuleSections.Unanswered, "Unit Type", "Product Branding")) = "Classic"
             bOr_60004 = bOr_60004 OrElse bAnd_60003
         End If
         If Not bOr_60004 Then
             Dim bAnd_60005 As Boolean = winProps.iSeriesID = 6
-            If bAnd_60005 Then bAnd_60005 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Unit Type", "Product Branding")) = "Omega"
+            If bAnd_60005 Then bAnd_60005 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, RuleSections.Unanswered, "Unit Type", "Product Branding")) = "Omega"
             bOr_60004 = bOr_60004 OrElse bAnd_60005
         End If
         If Not bOr_60004 Then
             Dim bAnd_60006 As Boolean = winProps.iSeriesID = 21
-            If bAnd_60006 Then bAnd_60006 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Unit Type", "Product Branding")) = "Classic"
+            If bAnd_60006 Then bAnd_60006 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, RuleSections.Unanswered, "Unit Type", "Product Branding")) = "Classic"
             bOr_60004 = bOr_60004 OrElse bAnd_60006
         End If
         If Not bOr_60004 Then
             Dim bAnd_60007 As Boolean = winProps.iSeriesID = 21
-            If bAnd_60007 Then bAnd_60007 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Unit Type", "Product Branding")) = "Omega"
+            If bAnd_60007 Then bAnd_60007 = CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_ProductBrandingAnswer", RuleVariableTypes.Text, winProps.QV4_UnitType_ProductBrandingAnswer, RuleSections.Unanswered, "Unit Type", "Product Branding")) = "Omega"
             bOr_60004 = bOr_60004 OrElse bAnd_60007
         End If
         If bOr_60004 Then
@@ -159,7 +159,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         Dim iRuleSetRuleID As Integer = 82443
         oRule.SetMainProperties(iRuleSetRuleID, 0, 848, 0, 0, 0)
 
-        If CSRuleVariableValue(oRule, New RuleVariable("QV6_BaseColor_BaseColorAnswer", RuleVariableTypes.Text, winProps.QV6_BaseColor_BaseColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Base Color", "Base Color")) = "White #141" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV6_BaseColor_BaseColorAnswer", RuleVariableTypes.Text, winProps.QV6_BaseColor_BaseColorAnswer, RuleSections.Unanswered, "Base Color", "Base Color")) = "White #141" Then
             sValue = "VW"
             rc &= sValue
             'macro
@@ -171,7 +171,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         iRuleSetRuleID = 82445
         oRule.SetMainProperties(iRuleSetRuleID, 0, 848, 0, 0, 0)
 
-        If CSRuleVariableValue(oRule, New RuleVariable("QV6_BaseColor_BaseColorAnswer", RuleVariableTypes.Text, winProps.QV6_BaseColor_BaseColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Base Color", "Base Color")) = "Cream White #137" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV6_BaseColor_BaseColorAnswer", RuleVariableTypes.Text, winProps.QV6_BaseColor_BaseColorAnswer, RuleSections.Unanswered, "Base Color", "Base Color")) = "Cream White #137" Then
             sValue = "VC"
             rc &= sValue
             'macro
@@ -194,9 +194,9 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
         ' "Unanswered" is compared as literal answer text and grouped with "No" and "Interior".
         ' With any of these three answers the exterior code comes from the aluminium base colour.
-        Dim bOr_87211 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "No"
-        If Not bOr_87211 Then bOr_87211 = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Unanswered"
-        If Not bOr_87211 Then bOr_87211 = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Interior"
+        Dim bOr_87211 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "No"
+        If Not bOr_87211 Then bOr_87211 = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Unanswered"
+        If Not bOr_87211 Then bOr_87211 = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Interior"
         If bOr_87211 Then
             ' The subcase's return replaces rc; dropping the assignment would lose the codes it
             ' appended.
@@ -207,9 +207,9 @@ Partial Public Class GeneratedScript_BillOfMaterials
         iRuleSetRuleID = 87213
         oRule.SetMainProperties(iRuleSetRuleID, 0, 0, 0, 0, 0)
 
-        Dim bOr_87214 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Exterior"
-        If Not bOr_87214 Then bOr_87214 = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Same)"
-        If Not bOr_87214 Then bOr_87214 = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Different)"
+        Dim bOr_87214 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Exterior"
+        If Not bOr_87214 Then bOr_87214 = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Same)"
+        If Not bOr_87214 Then bOr_87214 = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Different)"
         If bOr_87214 Then
             rc = GetWindowInstructionValue_Case848_R87213(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If
@@ -228,7 +228,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         Dim iRuleSetRuleID As Integer = 87225
         oRule.SetMainProperties(iRuleSetRuleID, 0, 848, 0, 0, 0)
 
-        If CSRuleVariableValue(oRule, New RuleVariable("QV9_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Text, winProps.QV9_BaseColor_ExteriorAluminumBaseColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Base Color", "Exterior Aluminum Base Color")) = "White (K-1285)" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV9_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Text, winProps.QV9_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unanswered, "Base Color", "Exterior Aluminum Base Color")) = "White (K-1285)" Then
             sValue = "WH"
             rc &= sValue
             'macro
@@ -240,7 +240,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         iRuleSetRuleID = 87226
         oRule.SetMainProperties(iRuleSetRuleID, 0, 848, 0, 0, 0)
 
-        If CSRuleVariableValue(oRule, New RuleVariable("QV9_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Text, winProps.QV9_BaseColor_ExteriorAluminumBaseColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Base Color", "Exterior Aluminum Base Color")) = "Commercial Brown (K-7390)" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV9_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Text, winProps.QV9_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unanswered, "Base Color", "Exterior Aluminum Base Color")) = "Commercial Brown (K-7390)" Then
             sValue = "BR"
             rc &= sValue
             'macro
@@ -252,7 +252,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         iRuleSetRuleID = 87227
         oRule.SetMainProperties(iRuleSetRuleID, 0, 848, 0, 0, 0)
 
-        If CSRuleVariableValue(oRule, New RuleVariable("QV9_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Text, winProps.QV9_BaseColor_ExteriorAluminumBaseColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Base Color", "Exterior Aluminum Base Color")) = "Black (K-90421)" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV9_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Text, winProps.QV9_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unanswered, "Base Color", "Exterior Aluminum Base Color")) = "Black (K-90421)" Then
             sValue = "BK"
             rc &= sValue
             'macro
@@ -264,7 +264,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         iRuleSetRuleID = 87228
         oRule.SetMainProperties(iRuleSetRuleID, 0, 848, 0, 0, 0)
 
-        If CSRuleVariableValue(oRule, New RuleVariable("QV9_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Text, winProps.QV9_BaseColor_ExteriorAluminumBaseColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Base Color", "Exterior Aluminum Base Color")) = "Clear Anodized" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV9_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Text, winProps.QV9_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unanswered, "Base Color", "Exterior Aluminum Base Color")) = "Clear Anodized" Then
             sValue = "AN"
             rc &= sValue
             'macro
@@ -291,20 +291,20 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' With "Same" the colour is read from the Paint Color answer; with "Exterior" or
         ' "Different" it is read from the Exterior Color answer. Keep this pairing identical
         ' across rules 87212, 87214 and 87215, or a unit could get two codes or none.
-        Dim bAnd_87218 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Exterior"
-        If bAnd_87218 Then bAnd_87218 = CSRuleVariableValue(oRule, New RuleVariable("QV10_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Text, winProps.QV10_ColorFinish_ExteriorColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Exterior Color")) <> "A-23 gentek black"
-        If bAnd_87218 Then bAnd_87218 = CSRuleVariableValue(oRule, New RuleVariable("QV10_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Text, winProps.QV10_ColorFinish_ExteriorColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Exterior Color")) <> "A-19 gentek commercial brown"
+        Dim bAnd_87218 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Exterior"
+        If bAnd_87218 Then bAnd_87218 = CSRuleVariableValue(oRule, New RuleVariable("QV10_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Text, winProps.QV10_ColorFinish_ExteriorColorAnswer, RuleSections.Unanswered, "Color / Finish", "Exterior Color")) <> "A-23 gentek black"
+        If bAnd_87218 Then bAnd_87218 = CSRuleVariableValue(oRule, New RuleVariable("QV10_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Text, winProps.QV10_ColorFinish_ExteriorColorAnswer, RuleSections.Unanswered, "Color / Finish", "Exterior Color")) <> "A-19 gentek commercial brown"
         Dim bOr_87219 As Boolean = bAnd_87218
         If Not bOr_87219 Then
-            Dim bAnd_87220 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Same)"
-            If bAnd_87220 Then bAnd_87220 = CSRuleVariableValue(oRule, New RuleVariable("QV11_ColorFinish_PaintColorAnswer", RuleVariableTypes.Text, winProps.QV11_ColorFinish_PaintColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint Color")) <> "A-19 gentek commercial brown"
-            If bAnd_87220 Then bAnd_87220 = CSRuleVariableValue(oRule, New RuleVariable("QV11_ColorFinish_PaintColorAnswer", RuleVariableTypes.Text, winProps.QV11_ColorFinish_PaintColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint Color")) <> "A-23 gentek black"
+            Dim bAnd_87220 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Same)"
+            If bAnd_87220 Then bAnd_87220 = CSRuleVariableValue(oRule, New RuleVariable("QV11_ColorFinish_PaintColorAnswer", RuleVariableTypes.Text, winProps.QV11_ColorFinish_PaintColorAnswer, RuleSections.Unanswered, "Color / Finish", "Paint Color")) <> "A-19 gentek commercial brown"
+            If bAnd_87220 Then bAnd_87220 = CSRuleVariableValue(oRule, New RuleVariable("QV11_ColorFinish_PaintColorAnswer", RuleVariableTypes.Text, winProps.QV11_ColorFinish_PaintColorAnswer, RuleSections.Unanswered, "Color / Finish", "Paint Color")) <> "A-23 gentek black"
             bOr_87219 = bOr_87219 OrElse bAnd_87220
         End If
         If Not bOr_87219 Then
-            Dim bAnd_87222 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Different)"
-            If bAnd_87222 Then bAnd_87222 = CSRuleVariableValue(oRule, New RuleVariable("QV10_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Text, winProps.QV10_ColorFinish_ExteriorColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Exterior Color")) <> "A-23 gentek black"
-            If bAnd_87222 Then bAnd_87222 = CSRuleVariableValue(oRule, New RuleVariable("QV10_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Text, winProps.QV10_ColorFinish_ExteriorColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Exterior Color")) <> "A-19 gentek commercial brown"
+            Dim bAnd_87222 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Different)"
+            If bAnd_87222 Then bAnd_87222 = CSRuleVariableValue(oRule, New RuleVariable("QV10_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Text, winProps.QV10_ColorFinish_ExteriorColorAnswer, RuleSections.Unanswered, "Color / Finish", "Exterior Color")) <> "A-23 gentek black"
+            If bAnd_87222 Then bAnd_87222 = CSRuleVariableValue(oRule, New RuleVariable("QV10_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Text, winProps.QV10_ColorFinish_ExteriorColorAnswer, RuleSections.Unanswered, "Color / Finish", "Exterior Color")) <> "A-19 gentek commercial brown"
             bOr_87219 = bOr_87219 OrElse bAnd_87222
         End If
         ' "WH" is the fallback for any painted colour that is neither black nor commercial brown,
@@ -321,17 +321,17 @@ Partial Public Class GeneratedScript_BillOfMaterials
         iRuleSetRuleID = 87214
         oRule.SetMainProperties(iRuleSetRuleID, 0, 848, 0, 0, 0)
 
-        Dim bAnd_87224 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Exterior"
-        If bAnd_87224 Then bAnd_87224 = CSRuleVariableValue(oRule, New RuleVariable("QV10_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Text, winProps.QV10_ColorFinish_ExteriorColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Exterior Color")) = "A-19 gentek commercial brown"
+        Dim bAnd_87224 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Exterior"
+        If bAnd_87224 Then bAnd_87224 = CSRuleVariableValue(oRule, New RuleVariable("QV10_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Text, winProps.QV10_ColorFinish_ExteriorColorAnswer, RuleSections.Unanswered, "Color / Finish", "Exterior Color")) = "A-19 gentek commercial brown"
         Dim bOr_87225 As Boolean = bAnd_87224
         If Not bOr_87225 Then
-            Dim bAnd_87226 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Same)"
-            If bAnd_87226 Then bAnd_87226 = CSRuleVariableValue(oRule, New RuleVariable("QV11_ColorFinish_PaintColorAnswer", RuleVariableTypes.Text, winProps.QV11_ColorFinish_PaintColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint Color")) = "A-19 gentek commercial brown"
+            Dim bAnd_87226 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Same)"
+            If bAnd_87226 Then bAnd_87226 = CSRuleVariableValue(oRule, New RuleVariable("QV11_ColorFinish_PaintColorAnswer", RuleVariableTypes.Text, winProps.QV11_ColorFinish_PaintColorAnswer, RuleSections.Unanswered, "Color / Finish", "Paint Color")) = "A-19 gentek commercial brown"
             bOr_87225 = bOr_87225 OrElse bAnd_87226
         End If
         If Not bOr_87225 Then
-            Dim bAnd_87227 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Different)"
-            If bAnd_87227 Then bAnd_87227 = CSRuleVariableValue(oRule, New RuleVariable("QV10_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Text, winProps.QV10_ColorFinish_ExteriorColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Exterior Color")) = "A-19 gentek commercial brown"
+            Dim bAnd_87227 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Different)"
+            If bAnd_87227 Then bAnd_87227 = CSRuleVariableValue(oRule, New RuleVariable("QV10_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Text, winProps.QV10_ColorFinish_ExteriorColorAnswer, RuleSections.Unanswered, "Color / Finish", "Exterior Color")) = "A-19 gentek commercial brown"
             bOr_87225 = bOr_87225 OrElse bAnd_87227
         End If
         ' Matches only commercial brown, read from the same answer that rule 87212 excluded for
@@ -348,17 +348,17 @@ Partial Public Class GeneratedScript_BillOfMaterials
         iRuleSetRuleID = 87215
         oRule.SetMainProperties(iRuleSetRuleID, 0, 848, 0, 0, 0)
 
-        Dim bAnd_87228 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Exterior"
-        If bAnd_87228 Then bAnd_87228 = CSRuleVariableValue(oRule, New RuleVariable("QV10_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Text, winProps.QV10_ColorFinish_ExteriorColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Exterior Color")) = "A-23 gentek black"
+        Dim bAnd_87228 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Exterior"
+        If bAnd_87228 Then bAnd_87228 = CSRuleVariableValue(oRule, New RuleVariable("QV10_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Text, winProps.QV10_ColorFinish_ExteriorColorAnswer, RuleSections.Unanswered, "Color / Finish", "Exterior Color")) = "A-23 gentek black"
         Dim bOr_87229 As Boolean = bAnd_87228
         If Not bOr_87229 Then
-            Dim bAnd_87230 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Same)"
-            If bAnd_87230 Then bAnd_87230 = CSRuleVariableValue(oRule, New RuleVariable("QV11_ColorFinish_PaintColorAnswer", RuleVariableTypes.Text, winProps.QV11_ColorFinish_PaintColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint Color")) = "A-23 gentek black"
+            Dim bAnd_87230 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Same)"
+            If bAnd_87230 Then bAnd_87230 = CSRuleVariableValue(oRule, New RuleVariable("QV11_ColorFinish_PaintColorAnswer", RuleVariableTypes.Text, winProps.QV11_ColorFinish_PaintColorAnswer, RuleSections.Unanswered, "Color / Finish", "Paint Color")) = "A-23 gentek black"
             bOr_87229 = bOr_87229 OrElse bAnd_87230
         End If
         If Not bOr_87229 Then
-            Dim bAnd_87231 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Different)"
-            If bAnd_87231 Then bAnd_87231 = CSRuleVariableValue(oRule, New RuleVariable("QV10_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Text, winProps.QV10_ColorFinish_ExteriorColorAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Exterior Color")) = "A-23 gentek black"
+            Dim bAnd_87231 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Different)"
+            If bAnd_87231 Then bAnd_87231 = CSRuleVariableValue(oRule, New RuleVariable("QV10_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Text, winProps.QV10_ColorFinish_ExteriorColorAnswer, RuleSections.Unanswered, "Color / Finish", "Exterior Color")) = "A-23 gentek black"
             bOr_87229 = bOr_87229 OrElse bAnd_87231
         End If
         ' Matches only black, read from the same answer that rule 87212 excluded for this paint
@@ -384,9 +384,9 @@ Partial Public Class GeneratedScript_BillOfMaterials
         Dim iRuleSetRuleID As Integer = 87220
         oRule.SetMainProperties(iRuleSetRuleID, 0, 0, 0, 0, 0)
 
-        Dim bOr_87221 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "No"
-        If Not bOr_87221 Then bOr_87221 = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Unanswered"
-        If Not bOr_87221 Then bOr_87221 = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Exterior"
+        Dim bOr_87221 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "No"
+        If Not bOr_87221 Then bOr_87221 = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Unanswered"
+        If Not bOr_87221 Then bOr_87221 = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Exterior"
         ' As with the exterior row, the subcase's returned string must be assigned back to rc.
         If bOr_87221 Then
             rc = GetWindowInstructionValue_Case848_R87220(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
@@ -396,9 +396,9 @@ Partial Public Class GeneratedScript_BillOfMaterials
         iRuleSetRuleID = 87216
         oRule.SetMainProperties(iRuleSetRuleID, 0, 0, 0, 0, 0)
 
-        Dim bOr_87217 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Interior"
-        If Not bOr_87217 Then bOr_87217 = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Same)"
-        If Not bOr_87217 Then bOr_87217 = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, NonCS_BillOfMaterials.RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Different)"
+        Dim bOr_87217 As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Interior"
+        If Not bOr_87217 Then bOr_87217 = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Same)"
+        If Not bOr_87217 Then bOr_87217 = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_PaintAnswer", RuleVariableTypes.Text, winProps.QV8_ColorFinish_PaintAnswer, RuleSections.Unanswered, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Different)"
         If bOr_87217 Then
             rc = GetWindowInstructionValue_Case848_R87216(AssemblyID, InstructionID, rc, oRule, winProps, oAttributes)
         End If

@@ -43,17 +43,17 @@ bomCase_wne_CASE_18886:
         ' The PVC code and "V" are added only when none of the three answers names one of the
         ' brown, black or slate colors handled further down. Each answer is tested on its own, so
         ' a matching value in any one of them skips this whole block.
-        If Not (CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, WeltaRia.RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Commercial Brown (A19)") _
-        AndAlso Not (CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, WeltaRia.RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Commercial Brown (K-7390)") _
-        AndAlso Not (CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, WeltaRia.RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Black (A23)") _
-        AndAlso Not (CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, WeltaRia.RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Black (K-90421)") _
-        AndAlso Not (CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, WeltaRia.RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Slate (A33)") _
-        AndAlso Not (CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV4_ColorFinish_PaintColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintColorAnswer, WeltaRia.RuleSections.Unknown, "Color / Finish", "Paint Color")) = "A-19 gentek commercial brown") _
-        AndAlso Not (CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV4_ColorFinish_PaintColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintColorAnswer, WeltaRia.RuleSections.Unknown, "Color / Finish", "Paint Color")) = "A-23 gentek black") _
-        AndAlso Not (CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV4_ColorFinish_PaintColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintColorAnswer, WeltaRia.RuleSections.Unknown, "Color / Finish", "Paint Color")) = "A-33 gentek slate") _
-        AndAlso Not (CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV5_ColorFinish_ExteriorColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV5_ColorFinish_ExteriorColorAnswer, WeltaRia.RuleSections.Unknown, "Color / Finish", "Exterior Color")) = "A-19 gentek commercial brown") _
-        AndAlso Not (CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV5_ColorFinish_ExteriorColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV5_ColorFinish_ExteriorColorAnswer, WeltaRia.RuleSections.Unknown, "Color / Finish", "Exterior Color")) = "A-23 gentek black") _
-        AndAlso Not (CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV5_ColorFinish_ExteriorColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV5_ColorFinish_ExteriorColorAnswer, WeltaRia.RuleSections.Unknown, "Color / Finish", "Exterior Color")) = "A-33 gentek slate") Then
+        If Not (CSRuleVariableValue(oRule, New RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Commercial Brown (A19)") _
+        AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Commercial Brown (K-7390)") _
+        AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Black (A23)") _
+        AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Black (K-90421)") _
+        AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Slate (A33)") _
+        AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV4_ColorFinish_PaintColorAnswer", RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintColorAnswer, RuleSections.Unknown, "Color / Finish", "Paint Color")) = "A-19 gentek commercial brown") _
+        AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV4_ColorFinish_PaintColorAnswer", RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintColorAnswer, RuleSections.Unknown, "Color / Finish", "Paint Color")) = "A-23 gentek black") _
+        AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV4_ColorFinish_PaintColorAnswer", RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintColorAnswer, RuleSections.Unknown, "Color / Finish", "Paint Color")) = "A-33 gentek slate") _
+        AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV5_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Funct, ilistValues.QV5_ColorFinish_ExteriorColorAnswer, RuleSections.Unknown, "Color / Finish", "Exterior Color")) = "A-19 gentek commercial brown") _
+        AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV5_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Funct, ilistValues.QV5_ColorFinish_ExteriorColorAnswer, RuleSections.Unknown, "Color / Finish", "Exterior Color")) = "A-23 gentek black") _
+        AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV5_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Funct, ilistValues.QV5_ColorFinish_ExteriorColorAnswer, RuleSections.Unknown, "Color / Finish", "Exterior Color")) = "A-33 gentek slate") Then
             ' If Not Base Color has value of: Commercial Brown (A19)
             ' AND Not Base Color has value of: Commercial Brown (K-7390)
             ' AND Not Base Color has value of: Black (A23)
@@ -69,7 +69,7 @@ bomCase_wne_CASE_18885:
             ' Table 450 here must stay in step with the "450" passed to LookupAttribute two lines
             ' below. Change both together.
             oRule.SetLookupProperties(386, 450, "Slider PVC Base Color Code")
-            Dim sTableValue As String = CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV6_BaseColor_BaseColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV6_BaseColor_BaseColorAnswer, WeltaRia.RuleSections.Expression, "Base Color", "Base Color"))
+            Dim sTableValue As String = CSRuleVariableValue(oRule, New RuleVariable("QV6_BaseColor_BaseColorAnswer", RuleVariableTypes.Funct, ilistValues.QV6_BaseColor_BaseColorAnswer, RuleSections.Expression, "Base Color", "Base Color"))
             ' The lookup result is appended as returned. An empty result adds no characters, but
             ' the rule is still logged.
             sResult = Me.DataAccess.LookupAttribute(sTableValue, String.Empty, String.Empty, "450")
@@ -88,10 +88,10 @@ bomCase_wne_CASE_18893:
         ' The BK, BR and SL checks do not depend on each other. If paint, exterior and base color
         ' answers name different colors, more than one code is appended, always in the order BK,
         ' BR, SL.
-        If CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV4_ColorFinish_PaintColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintColorAnswer, WeltaRia.RuleSections.Unknown, "Color / Finish", "Paint Color")) = "A-23 gentek black" _
-        OrElse CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV5_ColorFinish_ExteriorColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV5_ColorFinish_ExteriorColorAnswer, WeltaRia.RuleSections.Unknown, "Color / Finish", "Exterior Color")) = "A-23 gentek black" _
-        OrElse CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, WeltaRia.RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Black (A23)" _
-        OrElse CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, WeltaRia.RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Black (K-90421)" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV4_ColorFinish_PaintColorAnswer", RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintColorAnswer, RuleSections.Unknown, "Color / Finish", "Paint Color")) = "A-23 gentek black" _
+        OrElse CSRuleVariableValue(oRule, New RuleVariable("QV5_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Funct, ilistValues.QV5_ColorFinish_ExteriorColorAnswer, RuleSections.Unknown, "Color / Finish", "Exterior Color")) = "A-23 gentek black" _
+        OrElse CSRuleVariableValue(oRule, New RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Black (A23)" _
+        OrElse CSRuleVariableValue(oRule, New RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Black (K-90421)" Then
             ' If question: Paint Color has value of: A-23 gentek black
             ' OrElse Exterior Color has value of: A-23 gentek black
             ' OrElse Base Color has value of: Black (A23)
@@ -103,10 +103,10 @@ bomCase_wne_CASE_18891:
         End If
         oRule.SetMainProperties(70505, 0, 890, 0, 0, 0)
 bomCase_wne_CASE_18895:
-        If CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV4_ColorFinish_PaintColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintColorAnswer, WeltaRia.RuleSections.Unknown, "Color / Finish", "Paint Color")) = "A-19 gentek commercial brown" _
-        OrElse CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV5_ColorFinish_ExteriorColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV5_ColorFinish_ExteriorColorAnswer, WeltaRia.RuleSections.Unknown, "Color / Finish", "Exterior Color")) = "A-19 gentek commercial brown" _
-        OrElse CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, WeltaRia.RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Commercial Brown (A19)" _
-        OrElse CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, WeltaRia.RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Commercial Brown (K-7390)" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV4_ColorFinish_PaintColorAnswer", RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintColorAnswer, RuleSections.Unknown, "Color / Finish", "Paint Color")) = "A-19 gentek commercial brown" _
+        OrElse CSRuleVariableValue(oRule, New RuleVariable("QV5_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Funct, ilistValues.QV5_ColorFinish_ExteriorColorAnswer, RuleSections.Unknown, "Color / Finish", "Exterior Color")) = "A-19 gentek commercial brown" _
+        OrElse CSRuleVariableValue(oRule, New RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Commercial Brown (A19)" _
+        OrElse CSRuleVariableValue(oRule, New RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Commercial Brown (K-7390)" Then
             ' If question: Paint Color has value of: A-19 gentek commercial brown
             ' OrElse Exterior Color has value of: A-19 gentek commercial brown
             ' OrElse Base Color has value of: Commercial Brown (A19)
@@ -120,9 +120,9 @@ bomCase_wne_CASE_18892:
 bomCase_wne_CASE_19761:
         ' Slate has no K-numbered base color variant in this check, unlike the black and brown
         ' checks above.
-        If CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV4_ColorFinish_PaintColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintColorAnswer, WeltaRia.RuleSections.Unknown, "Color / Finish", "Paint Color")) = "A-33 gentek slate" _
-        OrElse CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV5_ColorFinish_ExteriorColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV5_ColorFinish_ExteriorColorAnswer, WeltaRia.RuleSections.Unknown, "Color / Finish", "Exterior Color")) = "A-33 gentek slate" _
-        OrElse CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, WeltaRia.RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Slate (A33)" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV4_ColorFinish_PaintColorAnswer", RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintColorAnswer, RuleSections.Unknown, "Color / Finish", "Paint Color")) = "A-33 gentek slate" _
+        OrElse CSRuleVariableValue(oRule, New RuleVariable("QV5_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Funct, ilistValues.QV5_ColorFinish_ExteriorColorAnswer, RuleSections.Unknown, "Color / Finish", "Exterior Color")) = "A-33 gentek slate" _
+        OrElse CSRuleVariableValue(oRule, New RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Slate (A33)" Then
             ' If question: Paint Color has value of: A-33 gentek slate
             ' OrElse Exterior Color has value of: A-33 gentek slate
             ' OrElse Base Color has value of: Slate (A33) then 
@@ -213,7 +213,7 @@ bomCase_wne_CASE_50754:
             ' Table 450 here must stay in step with the "450" passed to LookupAttribute two lines
             ' below.
             oRule.SetLookupProperties(386, 450, "Slider PVC Base Color Code")
-            Dim sTableValue As String = CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV2_BaseColor_BaseColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_BaseColorAnswer, WeltaRia.RuleSections.Expression, "Base Color", "Base Color"))
+            Dim sTableValue As String = CSRuleVariableValue(oRule, New RuleVariable("QV2_BaseColor_BaseColorAnswer", RuleVariableTypes.Funct, ilistValues.QV2_BaseColor_BaseColorAnswer, RuleSections.Expression, "Base Color", "Base Color"))
             sResult = Me.DataAccess.LookupAttribute(sTableValue, String.Empty, String.Empty, "450")
             rcWindowInstruction += sResult
             AddHistoryLogEntryLookupTableRule(70533, rcWindowInstruction, AssemblyID, InstructionID, -1, -1, GeneratedScript_BillOfMaterials.BomHistoryActions.Append, GeneratedScript_BillOfMaterials.BomHistoryTargets.Value, "Slider PVC Base Color Code")
@@ -223,8 +223,8 @@ bomCase_wne_CASE_18640:
         ' For series 19 and 24, Paint decides the next piece. Any answer other than "Exterior"
         ' appends the aluminum color code from table 487, while "Exterior" appends "W" in the next
         ' rule. Exactly one of the two applies for these series.
-        If (ilistValues.iSeriesID = 19 AndAlso Not (CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV4_ColorFinish_PaintAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintAnswer, WeltaRia.RuleSections.Unknown, "Color / Finish", "Paint")) = "Exterior")) _
-        OrElse (ilistValues.iSeriesID = 24 AndAlso Not (CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV4_ColorFinish_PaintAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintAnswer, WeltaRia.RuleSections.Unknown, "Color / Finish", "Paint")) = "Exterior")) Then
+        If (ilistValues.iSeriesID = 19 AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV4_ColorFinish_PaintAnswer", RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintAnswer, RuleSections.Unknown, "Color / Finish", "Paint")) = "Exterior")) _
+        OrElse (ilistValues.iSeriesID = 24 AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV4_ColorFinish_PaintAnswer", RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintAnswer, RuleSections.Unknown, "Color / Finish", "Paint")) = "Exterior")) Then
             ' If ( Series ID does Equal 19 _
             ' AND Not Paint has value of: Exterior) _
             ' OrElse ( Series ID does Equal 24 _
@@ -233,15 +233,15 @@ bomCase_wne_CASE_18639:
             ' Table 487 here must stay in step with the "487" passed to LookupAttribute two lines
             ' below.
             oRule.SetLookupProperties(404, 487, "Slider Aluminum Exterior Color Code Simplified")
-            Dim sTableValue As String = CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV5_BaseColor_ExteriorAluminumBaseColorAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV5_BaseColor_ExteriorAluminumBaseColorAnswer, WeltaRia.RuleSections.Expression, "Base Color", "Exterior Aluminum Base Color"))
+            Dim sTableValue As String = CSRuleVariableValue(oRule, New RuleVariable("QV5_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Funct, ilistValues.QV5_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Expression, "Base Color", "Exterior Aluminum Base Color"))
             sResult = Me.DataAccess.LookupAttribute(sTableValue, String.Empty, String.Empty, "487")
             rcWindowInstruction += sResult
             AddHistoryLogEntryLookupTableRule(86174, rcWindowInstruction, AssemblyID, InstructionID, -1, -1, GeneratedScript_BillOfMaterials.BomHistoryActions.Append, GeneratedScript_BillOfMaterials.BomHistoryTargets.Value, "Slider Aluminum Exterior Color Code Simplified")
         End If
         oRule.SetMainProperties(87994, 0, 888, 0, 0, 0)
 bomCase_wne_CASE_19575:
-        If (ilistValues.iSeriesID = 19 AndAlso CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV4_ColorFinish_PaintAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintAnswer, WeltaRia.RuleSections.Unknown, "Color / Finish", "Paint")) = "Exterior") _
-        OrElse (ilistValues.iSeriesID = 24 AndAlso CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV4_ColorFinish_PaintAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintAnswer, WeltaRia.RuleSections.Unknown, "Color / Finish", "Paint")) = "Exterior") Then
+        If (ilistValues.iSeriesID = 19 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV4_ColorFinish_PaintAnswer", RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintAnswer, RuleSections.Unknown, "Color / Finish", "Paint")) = "Exterior") _
+        OrElse (ilistValues.iSeriesID = 24 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV4_ColorFinish_PaintAnswer", RuleVariableTypes.Funct, ilistValues.QV4_ColorFinish_PaintAnswer, RuleSections.Unknown, "Color / Finish", "Paint")) = "Exterior") Then
             ' If ( Series ID does Equal 19 _
             ' AND Paint has value of: Exterior) _
             ' OrElse ( Series ID does Equal 24 _
@@ -310,8 +310,8 @@ bomCase_wne_CASE_89791:
 bomCase_wne_CASE_18642:
         ' The "-OXO" and "-OXXO" rules are independent. A TBD_Party_Slide unit with a center
         ' operating panel gets both, "-OXO" first.
-        If CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV7_UnitType_OperatingPanelExteriorViewAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV7_UnitType_OperatingPanelExteriorViewAnswer, WeltaRia.RuleSections.Unknown, "Unit Type", "Operating Panel (Exterior View)")) = "Center Panel Operating Left" _
-        OrElse CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV7_UnitType_OperatingPanelExteriorViewAnswer", WeltaRia.RuleVariableTypes.Funct, ilistValues.QV7_UnitType_OperatingPanelExteriorViewAnswer, WeltaRia.RuleSections.Unknown, "Unit Type", "Operating Panel (Exterior View)")) = "Center Panel Operating Right" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV7_UnitType_OperatingPanelExteriorViewAnswer", RuleVariableTypes.Funct, ilistValues.QV7_UnitType_OperatingPanelExteriorViewAnswer, RuleSections.Unknown, "Unit Type", "Operating Panel (Exterior View)")) = "Center Panel Operating Left" _
+        OrElse CSRuleVariableValue(oRule, New RuleVariable("QV7_UnitType_OperatingPanelExteriorViewAnswer", RuleVariableTypes.Funct, ilistValues.QV7_UnitType_OperatingPanelExteriorViewAnswer, RuleSections.Unknown, "Unit Type", "Operating Panel (Exterior View)")) = "Center Panel Operating Right" Then
             ' If question: Operating Panel (Exterior View) has value of: 
             '  Center Panel Operating Left
             ' OrElse Operating Panel (Exterior View) has value of: 
@@ -342,9 +342,9 @@ ErrHandler:
         Dim sResult As String = String.Empty
         oRule.SetMainProperties(89790, 0, 888, 0, 0, 0)
 tblCase_qtable_CASE_89790:
-        If CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV5_BaseColor_ExteriorAluminumBaseColorAnswer", WeltaRia.RuleVariableTypes.Funct, winProps.QV5_BaseColor_ExteriorAluminumBaseColorAnswer, WeltaRia.RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Black (K-90421)" _
-        OrElse CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV5_BaseColor_ExteriorAluminumBaseColorAnswer", WeltaRia.RuleVariableTypes.Funct, winProps.QV5_BaseColor_ExteriorAluminumBaseColorAnswer, WeltaRia.RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Commercial Brown (K-7390)" _
-        OrElse CSRuleVariableValue(oRule, New WeltaRia.RuleVariable("QV5_BaseColor_ExteriorAluminumBaseColorAnswer", WeltaRia.RuleVariableTypes.Funct, winProps.QV5_BaseColor_ExteriorAluminumBaseColorAnswer, WeltaRia.RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "White (K-1285)" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV5_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Funct, winProps.QV5_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Black (K-90421)" _
+        OrElse CSRuleVariableValue(oRule, New RuleVariable("QV5_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Funct, winProps.QV5_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "Commercial Brown (K-7390)" _
+        OrElse CSRuleVariableValue(oRule, New RuleVariable("QV5_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Funct, winProps.QV5_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.Unknown, "Base Color", "Exterior Aluminum Base Color")) = "White (K-1285)" Then
             ' If question: Base Color has value of: Black (K-90421)
             ' OrElse Base Color has value of: Commercial Brown (K-7390)
             ' OrElse Base Color has value of: White (K-1285) then 

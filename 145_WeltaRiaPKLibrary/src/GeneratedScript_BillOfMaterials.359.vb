@@ -281,6 +281,9 @@ Partial Public Class GeneratedScript_BillOfMaterials
       Return rc
    End Function
 
+' These three classes repeat WindowInfo_WNAIV976 (GeneratedScript_BillOfMaterials.730.vb) and
+' WindowInfo_WNAIV581/582 (.731.vb), whose fuller copies are built; these stay out of the build.
+#If False Then
 #Region "Window Information Classes"
 
    ''' <summary>
@@ -415,5 +418,6 @@ Partial Public Class GeneratedScript_BillOfMaterials
    End Class
 
 #End Region
+#End If
 
 End Class

@@ -52,13 +52,13 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' two codes is written. The doubled quote inside the literal is an inch sign, so "5
         ' 3/8""" compares against the text 5 3/8" and an answer without the mark falls through
         ' to AH__WVAPS7.
-        If CSRuleVariableValue(oRule, New WeltaRia.PKLibrary.NonCS_BillOfMaterials.RuleVariable("QV6_Frame_JambWidthAnswer", 1, winProps.QV6_Frame_JambWidthAnswer, RuleSections.none, "Frame", "Jamb Width")) = "5 3/8""" OrElse CSRuleVariableValue(oRule, New WeltaRia.PKLibrary.NonCS_BillOfMaterials.RuleVariable("QV6_Frame_JambWidthAnswer", 1, winProps.QV6_Frame_JambWidthAnswer, RuleSections.none, "Frame", "Jamb Width")) = "6 5/8""" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_JambWidthAnswer", 1, winProps.QV6_Frame_JambWidthAnswer, RuleSections.none, "Frame", "Jamb Width")) = "5 3/8""" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_JambWidthAnswer", 1, winProps.QV6_Frame_JambWidthAnswer, RuleSections.none, "Frame", "Jamb Width")) = "6 5/8""" Then
             sValue = "AH__WVAPS5-2"
             rc = sValue
             AddHistoryLogEntryStandardValueRule(88676, rc, AssemblyID, -1, PartID, -1, 1, 5, "AH__WVAPS5-2")
         End If
         oRule.SetMainProperties(88538, Constants.eHardcodedBy.NotSet_, eRuleCategory.None, 488, eBomRank.Primary, eHeaderOfParentBom.NotSet)
-        If CSRuleVariableValue(oRule, New WeltaRia.PKLibrary.NonCS_BillOfMaterials.RuleVariable("QV6_Frame_JambWidthAnswer", 1, winProps.QV6_Frame_JambWidthAnswer, RuleSections.none, "Frame", "Jamb Width")) <> "5 3/8""" AndAlso CSRuleVariableValue(oRule, New WeltaRia.PKLibrary.NonCS_BillOfMaterials.RuleVariable("QV6_Frame_JambWidthAnswer", 1, winProps.QV6_Frame_JambWidthAnswer, RuleSections.none, "Frame", "Jamb Width")) <> "6 5/8""" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_JambWidthAnswer", 1, winProps.QV6_Frame_JambWidthAnswer, RuleSections.none, "Frame", "Jamb Width")) <> "5 3/8""" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_JambWidthAnswer", 1, winProps.QV6_Frame_JambWidthAnswer, RuleSections.none, "Frame", "Jamb Width")) <> "6 5/8""" Then
             sValue = "AH__WVAPS7"
             rc = sValue
             AddHistoryLogEntryStandardValueRule(88538, rc, AssemblyID, -1, PartID, -1, 1, 5, "AH__WVAPS7")
@@ -250,7 +250,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' The comparison is exact, so "Footlock Black" does not match here and a window cannot
         ' pick up both suffixes. "Footlock" gives "AFOOTLOCK-WH", "Footlock Black" gives
         ' "AFOOTLOCK-BK", and any other answer leaves plain "AFOOTLOCK".
-        If CSRuleVariableValue(rg, New WeltaRia.PKLibrary.NonCS_BillOfMaterials.RuleVariable("QV2_Hardware_FootlockAnswer", 1, winProps.QV2_Hardware_FootlockAnswer, RuleSections.none, "Hardware", "Footlock")) = "Footlock" Then
+        If CSRuleVariableValue(rg, New RuleVariable("QV2_Hardware_FootlockAnswer", 1, winProps.QV2_Hardware_FootlockAnswer, RuleSections.none, "Hardware", "Footlock")) = "Footlock" Then
             sValue = "-WH"
             PartID_Value = PartID_Value & sValue
             AddHistoryLogEntryStandardValueRule(90607, PartID_Value, AssemblyID, -1, PartID, -1, 6, 5, "-WH")
@@ -258,7 +258,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
         'Get Footlock Black for QV2_Hardware_FootlockAnswer
         rg.SetMainProperties(90608, Constants.eHardcodedBy.NotSet_, eRuleCategory.None, 492, eBomRank.Primary, eHeaderOfParentBom.NotSet)
-        If CSRuleVariableValue(rg, New WeltaRia.PKLibrary.NonCS_BillOfMaterials.RuleVariable("QV2_Hardware_FootlockAnswer", 1, winProps.QV2_Hardware_FootlockAnswer, RuleSections.none, "Hardware", "Footlock")) = "Footlock Black" Then
+        If CSRuleVariableValue(rg, New RuleVariable("QV2_Hardware_FootlockAnswer", 1, winProps.QV2_Hardware_FootlockAnswer, RuleSections.none, "Hardware", "Footlock")) = "Footlock Black" Then
             sValue = "-BK"
             PartID_Value = PartID_Value & sValue
             AddHistoryLogEntryStandardValueRule(90608, PartID_Value, AssemblyID, -1, PartID, -1, 6, 5, "-BK")
@@ -323,7 +323,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             ' The Base Color answer text is the key for the lookup in table "450" on the next
             ' line. Whatever the lookup returns is inserted as is between the prefix and VTTR,
             ' and an empty result is not checked for.
-            sPVCColorCodeValue = CSRuleVariableValue(oRule, New WeltaRia.PKLibrary.NonCS_BillOfMaterials.RuleVariable("QV2_BaseColor_BaseColorAnswer", 1, winProps.QV2_BaseColor_BaseColorAnswer, 1, "Base Color", "Base Color"))
+            sPVCColorCodeValue = CSRuleVariableValue(oRule, New RuleVariable("QV2_BaseColor_BaseColorAnswer", 1, winProps.QV2_BaseColor_BaseColorAnswer, 1, "Base Color", "Base Color"))
             sValue = DataAccess.LookupAttribute(sPVCColorCodeValue, String.Empty, String.Empty, "450")
             rc = rc & sValue
             AddHistoryLogEntryLookupTableRule(69224, rc, AssemblyID, -1, PartID, -1, 6, 5, "Slider PVC Base Color Code")
@@ -349,7 +349,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
             oRule.SetMainProperties(88736, Constants.eHardcodedBy.NotSet_, eRuleCategory.None, 482, eBomRank.Primary, eHeaderOfParentBom.NotSet)
             oRule.SetLookupProperties(386, 450, "Slider PVC Base Color Code")
-            sPVCColorCodeValue = CSRuleVariableValue(oRule, New WeltaRia.PKLibrary.NonCS_BillOfMaterials.RuleVariable("QV2_BaseColor_BaseColorAnswer", 1, winProps.QV2_BaseColor_BaseColorAnswer, 1, "Base Color", "Base Color"))
+            sPVCColorCodeValue = CSRuleVariableValue(oRule, New RuleVariable("QV2_BaseColor_BaseColorAnswer", 1, winProps.QV2_BaseColor_BaseColorAnswer, 1, "Base Color", "Base Color"))
             sValue = DataAccess.LookupAttribute(sPVCColorCodeValue, String.Empty, String.Empty, "450")
             rc = rc & sValue
             AddHistoryLogEntryLookupTableRule(88736, rc, AssemblyID, -1, PartID, -1, 6, 5, "Slider PVC Base Color Code")

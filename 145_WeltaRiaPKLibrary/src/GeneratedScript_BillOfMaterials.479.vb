@@ -21,7 +21,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' with a right panel). The panel answer is only fetched once the assembly id matches.
         ' Rule 68411 below is the mirror image, so a 130 or 131 unit with a left or right
         ' answer gets exactly one of M or F. Any other answer gets neither.
-        If AssemblyID = 130 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, WeltaRia.RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Left Operating Panel (Exterior View)" OrElse AssemblyID = 131 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, WeltaRia.RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Right Operating Panel (Exterior View)" Then
+        If AssemblyID = 130 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Left Operating Panel (Exterior View)" OrElse AssemblyID = 131 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Right Operating Panel (Exterior View)" Then
             sTemp = "M"
             rc &= sTemp
             ' Each history entry is written after the append, so it records the whole number
@@ -30,7 +30,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         End If
 
         oRule.SetMainProperties(68411, 0, 0, 287, 0, 0)
-        If AssemblyID = 130 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, WeltaRia.RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Right Operating Panel (Exterior View)" OrElse AssemblyID = 131 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, WeltaRia.RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Left Operating Panel (Exterior View)" Then
+        If AssemblyID = 130 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Right Operating Panel (Exterior View)" OrElse AssemblyID = 131 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Left Operating Panel (Exterior View)" Then
             sTemp = "F"
             rc &= sTemp
             Me.AddHistoryLogEntryStandardValueRule(68411, rc, AssemblyID, -1, PartID, -1, NonCS_BillOfMaterials.BomHistoryActions.AddedPart, NonCS_BillOfMaterials.BomHistoryTargets.PartNumber, "F")
@@ -46,7 +46,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' By precedence there are three alternatives: 130 with product type _40 and a left
         ' panel, 130 with _50 whatever the panel answer, or 173 with _60. Example: assembly
         ' 130, type _50, right panel gives "F" from 68411, then the current value, then "L".
-        If AssemblyID = 130 AndAlso winProps.iBasePType = WeltaRia.ProductTypes._40 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, WeltaRia.RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Left Operating Panel (Exterior View)" OrElse AssemblyID = 130 AndAlso winProps.iBasePType = WeltaRia.ProductTypes._50 OrElse AssemblyID = 173 AndAlso winProps.iBasePType = WeltaRia.ProductTypes._60 Then
+        If AssemblyID = 130 AndAlso winProps.iBasePType = WeltaRia.ProductTypes._40 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Left Operating Panel (Exterior View)" OrElse AssemblyID = 130 AndAlso winProps.iBasePType = WeltaRia.ProductTypes._50 OrElse AssemblyID = 173 AndAlso winProps.iBasePType = WeltaRia.ProductTypes._60 Then
             sTemp = "L"
             rc &= sTemp
             Me.AddHistoryLogEntryStandardValueRule(68405, rc, AssemblyID, -1, PartID, -1, NonCS_BillOfMaterials.BomHistoryActions.AddedPart, NonCS_BillOfMaterials.BomHistoryTargets.PartNumber, "L")
@@ -55,7 +55,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         oRule.SetMainProperties(68408, 0, 0, 287, 0, 0)
         ' This mirrors the L rule above, with the opposite panel and assembly 131. Note that
         ' 172 gets R here while 173 gets L above.
-        If AssemblyID = 131 AndAlso winProps.iBasePType = WeltaRia.ProductTypes._40 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, WeltaRia.RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Right Operating Panel (Exterior View)" OrElse AssemblyID = 131 AndAlso winProps.iBasePType = WeltaRia.ProductTypes._50 OrElse AssemblyID = 172 AndAlso winProps.iBasePType = WeltaRia.ProductTypes._60 Then
+        If AssemblyID = 131 AndAlso winProps.iBasePType = WeltaRia.ProductTypes._40 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Right Operating Panel (Exterior View)" OrElse AssemblyID = 131 AndAlso winProps.iBasePType = WeltaRia.ProductTypes._50 OrElse AssemblyID = 172 AndAlso winProps.iBasePType = WeltaRia.ProductTypes._60 Then
             sTemp = "R"
             rc &= sTemp
             Me.AddHistoryLogEntryStandardValueRule(68408, rc, AssemblyID, -1, PartID, -1, NonCS_BillOfMaterials.BomHistoryActions.AddedPart, NonCS_BillOfMaterials.BomHistoryTargets.PartNumber, "R")
@@ -74,12 +74,12 @@ Partial Public Class GeneratedScript_BillOfMaterials
         oRule.SetMainProperties(68425, 0, 0, 0, 0, 0)
         ' This test and the one for 68424 are complements, so for a given panel answer only
         ' one of the two branches runs.
-        If CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, WeltaRia.RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) <> "Center Panel Operating Right" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, WeltaRia.RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) <> "Center Panel Operating Left" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) <> "Center Panel Operating Right" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) <> "Center Panel Operating Left" Then
             rc = Me.GetWindowPartIDValue_Case287_R68425(AssemblyID, PartID, rc, oRule, winProps, oAttributes)
         End If
 
         oRule.SetMainProperties(68424, 0, 0, 0, 0, 0)
-        If CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, WeltaRia.RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Center Panel Operating Left" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, WeltaRia.RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Center Panel Operating Right" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Center Panel Operating Left" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Center Panel Operating Right" Then
             rc = Me.GetWindowPartIDValue_Case287_R68424(AssemblyID, PartID, rc, oRule, winProps, oAttributes)
         End If
 
@@ -153,14 +153,14 @@ Partial Public Class GeneratedScript_BillOfMaterials
         Me.AddHistoryLogEntryCustomFunctionRule(68426, rc, AssemblyID, -1, PartID, -1, NonCS_BillOfMaterials.BomHistoryActions.AddedPart, NonCS_BillOfMaterials.BomHistoryTargets.PartNumber, "GETCURRENTAINST804")
 
         oRule.SetMainProperties(68429, 0, 0, 287, 0, 0)
-        If AssemblyID = 132 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, WeltaRia.RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Center Panel Operating Left" Then
+        If AssemblyID = 132 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Center Panel Operating Left" Then
             sTemp = "L"
             rc &= sTemp
             Me.AddHistoryLogEntryStandardValueRule(68429, rc, AssemblyID, -1, PartID, -1, NonCS_BillOfMaterials.BomHistoryActions.AddedPart, NonCS_BillOfMaterials.BomHistoryTargets.PartNumber, "L")
         End If
 
         oRule.SetMainProperties(73551, 0, 0, 287, 0, 0)
-        If AssemblyID = 132 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, WeltaRia.RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Center Panel Operating Right" Then
+        If AssemblyID = 132 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_UnitType_OperatingPanelExteriorViewAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV6_UnitType_OperatingPanelExteriorViewAnswer, RuleSections.Wrapping, "Unit Type", "Operating Panel (Exterior View)")) = "Center Panel Operating Right" Then
             sTemp = "R"
             rc &= sTemp
             Me.AddHistoryLogEntryStandardValueRule(73551, rc, AssemblyID, -1, PartID, -1, NonCS_BillOfMaterials.BomHistoryActions.AddedPart, NonCS_BillOfMaterials.BomHistoryTargets.PartNumber, "R")
@@ -251,7 +251,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             ' The second argument matches the table id passed to LookupAttribute ("450"), and
             ' the name matches the one logged for this step.
             oRule.SetLookupProperties(386, 450, "Slider PVC Base Color Code")
-            sTemp2 = Me.CSRuleVariableValue(oRule, New RuleVariable("QV2_BaseColor_BaseColorAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV2_BaseColor_BaseColorAnswer, WeltaRia.RuleSections.Window, "Base Color", "Base Color"))
+            sTemp2 = Me.CSRuleVariableValue(oRule, New RuleVariable("QV2_BaseColor_BaseColorAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV2_BaseColor_BaseColorAnswer, RuleSections.Window, "Base Color", "Base Color"))
             ' The base color answer is the only key supplied. DirectCast throws
             ' InvalidCastException if this instance is not a VSAPKLibrary.
             sTemp = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupAttribute(sTemp2, String.Empty, String.Empty, "450")
@@ -266,7 +266,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             ' This uses the same sill depth table (526) as case 281, here keyed by the QV4
             ' jamb depth answer.
             oRule.SetLookupProperties(432, 526, "Frame Sill Depth Code (Slider)")
-            sTemp2 = Me.CSRuleVariableValue(oRule, New RuleVariable("QV4_Frame_BaseJambDepthAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV4_Frame_BaseJambDepthAnswer, WeltaRia.RuleSections.Window, "Frame", "Base Jamb Depth"))
+            sTemp2 = Me.CSRuleVariableValue(oRule, New RuleVariable("QV4_Frame_BaseJambDepthAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV4_Frame_BaseJambDepthAnswer, RuleSections.Window, "Frame", "Base Jamb Depth"))
             sTemp = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupAttribute(sTemp2, String.Empty, String.Empty, "526")
             rc &= sTemp
             Me.AddHistoryLogEntryLookupTableRule(60755, rc, AssemblyID, -1, PartID, -1, NonCS_BillOfMaterials.BomHistoryActions.AddedPart, NonCS_BillOfMaterials.BomHistoryTargets.PartNumber, "Frame Sill Depth Code (Slider)")
@@ -276,7 +276,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         oRule.SetMainProperties(88682, 0, 0, 0, 0, 0)
         ' An all-PVC sill qualifies for every series, but an aluminum sill only for series 21
         ' to 24. When nothing matches, the RH__ number built above is returned unchanged.
-        If CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, WeltaRia.RuleSections.Wrapping, "Frame", "Sill Type")) = "All PVC Sill" OrElse winProps.iSeriesID = 21 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, WeltaRia.RuleSections.Wrapping, "Frame", "Sill Type")) = "Aluminum Sill" OrElse winProps.iSeriesID = 22 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, WeltaRia.RuleSections.Wrapping, "Frame", "Sill Type")) = "Aluminum Sill" OrElse winProps.iSeriesID = 23 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, WeltaRia.RuleSections.Wrapping, "Frame", "Sill Type")) = "Aluminum Sill" OrElse winProps.iSeriesID = 24 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, WeltaRia.RuleSections.Wrapping, "Frame", "Sill Type")) = "Aluminum Sill" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, RuleSections.Wrapping, "Frame", "Sill Type")) = "All PVC Sill" OrElse winProps.iSeriesID = 21 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, RuleSections.Wrapping, "Frame", "Sill Type")) = "Aluminum Sill" OrElse winProps.iSeriesID = 22 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, RuleSections.Wrapping, "Frame", "Sill Type")) = "Aluminum Sill" OrElse winProps.iSeriesID = 23 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, RuleSections.Wrapping, "Frame", "Sill Type")) = "Aluminum Sill" OrElse winProps.iSeriesID = 24 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, RuleSections.Wrapping, "Frame", "Sill Type")) = "Aluminum Sill" Then
             ' The callee replaces rc (rc = ...) rather than appending to it, so the RH__
             ' number built above is discarded whenever an AH__ number is chosen.
             rc = Me.GetWindowPartIDValue_Case291_R88682(AssemblyID, PartID, rc, oRule, winProps)
@@ -296,12 +296,12 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' The doubled quote is VB's escape, so the compared text is 5 3/8" with a trailing
         ' inch mark. The next rule tests the exact complement, so for a given answer only one
         ' of 88683 and 88684 runs.
-        If CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_JambWidthAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV6_Frame_JambWidthAnswer, WeltaRia.RuleSections.Wrapping, "Frame", "Jamb Width")) = "5 3/8""" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_JambWidthAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV6_Frame_JambWidthAnswer, WeltaRia.RuleSections.Wrapping, "Frame", "Jamb Width")) = "6 5/8""" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_JambWidthAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV6_Frame_JambWidthAnswer, RuleSections.Wrapping, "Frame", "Jamb Width")) = "5 3/8""" OrElse CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_JambWidthAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV6_Frame_JambWidthAnswer, RuleSections.Wrapping, "Frame", "Jamb Width")) = "6 5/8""" Then
             rc = Me.GetWindowPartIDValue_Case291_R88683(AssemblyID, PartID, rc, oRule, winProps)
         End If
 
         oRule.SetMainProperties(88684, 0, 0, 0, 0, 0)
-        If CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_JambWidthAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV6_Frame_JambWidthAnswer, WeltaRia.RuleSections.Wrapping, "Frame", "Jamb Width")) <> "5 3/8""" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_JambWidthAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV6_Frame_JambWidthAnswer, WeltaRia.RuleSections.Wrapping, "Frame", "Jamb Width")) <> "6 5/8""" Then
+        If CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_JambWidthAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV6_Frame_JambWidthAnswer, RuleSections.Wrapping, "Frame", "Jamb Width")) <> "5 3/8""" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_JambWidthAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV6_Frame_JambWidthAnswer, RuleSections.Wrapping, "Frame", "Jamb Width")) <> "6 5/8""" Then
             rc = Me.GetWindowPartIDValue_Case291_R88684(AssemblyID, PartID, rc, oRule, winProps)
         End If
 
@@ -328,7 +328,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         oRule.SetMainProperties(88501, 0, 0, 291, 0, 0)
         ' Series 21 to 24 with an aluminum sill match neither this test nor the one above, so
         ' rc keeps the RH__ number passed in.
-        If winProps.iSeriesID = 21 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, WeltaRia.RuleSections.Wrapping, "Frame", "Sill Type")) = "All PVC Sill" OrElse winProps.iSeriesID = 22 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, WeltaRia.RuleSections.Wrapping, "Frame", "Sill Type")) = "All PVC Sill" OrElse winProps.iSeriesID = 23 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, WeltaRia.RuleSections.Wrapping, "Frame", "Sill Type")) = "All PVC Sill" OrElse winProps.iSeriesID = 24 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, WeltaRia.RuleSections.Wrapping, "Frame", "Sill Type")) = "All PVC Sill" Then
+        If winProps.iSeriesID = 21 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, RuleSections.Wrapping, "Frame", "Sill Type")) = "All PVC Sill" OrElse winProps.iSeriesID = 22 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, RuleSections.Wrapping, "Frame", "Sill Type")) = "All PVC Sill" OrElse winProps.iSeriesID = 23 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, RuleSections.Wrapping, "Frame", "Sill Type")) = "All PVC Sill" OrElse winProps.iSeriesID = 24 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV5_Frame_SillTypeAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV5_Frame_SillTypeAnswer, RuleSections.Wrapping, "Frame", "Sill Type")) = "All PVC Sill" Then
             sTemp = "AH__WVAPS5-2"
             rc = sTemp
             Me.AddHistoryLogEntryStandardValueRule(88501, rc, AssemblyID, -1, PartID, -1, NonCS_BillOfMaterials.BomHistoryActions.AddedString, NonCS_BillOfMaterials.BomHistoryTargets.PartNumber, "AH__WVAPS5-2")
@@ -396,7 +396,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
             oRule.SetMainProperties(60749, 0, 0, 281, 0, 0)
             oRule.SetLookupProperties(432, 526, "Frame Sill Depth Code (Slider)")
-            sTemp2 = Me.CSRuleVariableValue(oRule, New RuleVariable("QV2_Frame_BaseJambDepthAnswer", WeltaRia.RuleVariableTypes.EstimatingQuestion, winProps.QV2_Frame_BaseJambDepthAnswer, WeltaRia.RuleSections.Window, "Frame", "Base Jamb Depth"))
+            sTemp2 = Me.CSRuleVariableValue(oRule, New RuleVariable("QV2_Frame_BaseJambDepthAnswer", RuleVariableTypes.EstimatingQuestion, winProps.QV2_Frame_BaseJambDepthAnswer, RuleSections.Window, "Frame", "Base Jamb Depth"))
             sTemp = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupAttribute(sTemp2, String.Empty, String.Empty, "526")
             rc &= sTemp
             Me.AddHistoryLogEntryLookupTableRule(60749, rc, AssemblyID, -1, PartID, -1, NonCS_BillOfMaterials.BomHistoryActions.AddedPart, NonCS_BillOfMaterials.BomHistoryTargets.PartNumber, "Frame Sill Depth Code (Slider)")

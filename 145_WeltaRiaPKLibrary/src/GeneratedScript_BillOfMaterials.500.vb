@@ -12,10 +12,10 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
         ' Passes only when neither the paint nor the exterior colour is one of the two listed
         ' colours. These are the same four comparisons that give "VW" in R85067.
-        Dim bPassesConditions As Boolean = Not (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV7_ColorFinish_PaintColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV7_ColorFinish_PaintColorAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Color / Finish", "Paint Color")) = "A-19 gentek commercial brown")
-        bPassesConditions = bPassesConditions AndAlso Not (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV7_ColorFinish_PaintColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV7_ColorFinish_PaintColorAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Color / Finish", "Paint Color")) = "A-23 gentek black")
-        bPassesConditions = bPassesConditions AndAlso Not (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV8_ColorFinish_ExteriorColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV8_ColorFinish_ExteriorColorAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Color / Finish", "Exterior Color")) = "A-19 gentek commercial brown")
-        bPassesConditions = bPassesConditions AndAlso Not (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV8_ColorFinish_ExteriorColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV8_ColorFinish_ExteriorColorAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Color / Finish", "Exterior Color")) = "A-23 gentek black")
+        Dim bPassesConditions As Boolean = Not (CSRuleVariableValue(oRule, New RuleVariable("QV7_ColorFinish_PaintColorAnswer", RuleVariableTypes.Name, winProps.QV7_ColorFinish_PaintColorAnswer, RuleSections.eoptionSection, "Color / Finish", "Paint Color")) = "A-19 gentek commercial brown")
+        bPassesConditions = bPassesConditions AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV7_ColorFinish_PaintColorAnswer", RuleVariableTypes.Name, winProps.QV7_ColorFinish_PaintColorAnswer, RuleSections.eoptionSection, "Color / Finish", "Paint Color")) = "A-23 gentek black")
+        bPassesConditions = bPassesConditions AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Name, winProps.QV8_ColorFinish_ExteriorColorAnswer, RuleSections.eoptionSection, "Color / Finish", "Exterior Color")) = "A-19 gentek commercial brown")
+        bPassesConditions = bPassesConditions AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Name, winProps.QV8_ColorFinish_ExteriorColorAnswer, RuleSections.eoptionSection, "Color / Finish", "Exterior Color")) = "A-23 gentek black")
 
         If bPassesConditions = True Then
             PartIDValue = "RV__"
@@ -39,7 +39,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             oRule.SetLookupProperties(387, 451, "Slider Aluminum Exterior Color Code")
             ' The exterior aluminium base colour answer is the lookup key. Whatever the lookup
             ' returns is appended as is, with no condition.
-            sLookupTable = CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, NonCS_BillOfMaterials.RuleSections.ematerialSection, "Base Color", "Exterior Aluminum Base Color"))
+            sLookupTable = CSRuleVariableValue(oRule, New RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Name, winProps.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.ematerialSection, "Base Color", "Exterior Aluminum Base Color"))
             PartIDValue = Me.DataAccess.LookupAttribute(sLookupTable, String.Empty, String.Empty, "451")
             rc = rc & PartIDValue
             AddHistoryLogEntryLookupTableRule(70034, rc, AssemblyID, -1, PartID, -1, BomHistoryActions.AppendPartIDValue, _
@@ -53,11 +53,11 @@ Partial Public Class GeneratedScript_BillOfMaterials
         Dim PartIDValue As String = String.Empty
         oRule.SetMainProperties(85068, 0, 0, 193, 0, 0)
 
-        Dim bPassesConditions As Boolean = CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV8_ColorFinish_ExteriorColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV8_ColorFinish_ExteriorColorAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Color / Finish", "Exterior Color")) = "A-19 gentek commercial brown"
+        Dim bPassesConditions As Boolean = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Name, winProps.QV8_ColorFinish_ExteriorColorAnswer, RuleSections.eoptionSection, "Color / Finish", "Exterior Color")) = "A-19 gentek commercial brown"
         ' Either answer being brown is enough. The paint answer is read only when the exterior
         ' one is not brown.
         If bPassesConditions = False Then
-            bPassesConditions = CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV7_ColorFinish_PaintColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV7_ColorFinish_PaintColorAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Color / Finish", "Paint Color")) = "A-19 gentek commercial brown"
+            bPassesConditions = CSRuleVariableValue(oRule, New RuleVariable("QV7_ColorFinish_PaintColorAnswer", RuleVariableTypes.Name, winProps.QV7_ColorFinish_PaintColorAnswer, RuleSections.eoptionSection, "Color / Finish", "Paint Color")) = "A-19 gentek commercial brown"
         End If
 
         If bPassesConditions = True Then
@@ -68,9 +68,9 @@ Partial Public Class GeneratedScript_BillOfMaterials
         End If
 
         oRule.SetMainProperties(85117, 0, 0, 193, 0, 0)
-        bPassesConditions = CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV8_ColorFinish_ExteriorColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV8_ColorFinish_ExteriorColorAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Color / Finish", "Exterior Color")) = "A-23 gentek black"
+        bPassesConditions = CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Name, winProps.QV8_ColorFinish_ExteriorColorAnswer, RuleSections.eoptionSection, "Color / Finish", "Exterior Color")) = "A-23 gentek black"
         If bPassesConditions = False Then
-            bPassesConditions = CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV7_ColorFinish_PaintColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV7_ColorFinish_PaintColorAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Color / Finish", "Paint Color")) = "A-23 gentek black"
+            bPassesConditions = CSRuleVariableValue(oRule, New RuleVariable("QV7_ColorFinish_PaintColorAnswer", RuleVariableTypes.Name, winProps.QV7_ColorFinish_PaintColorAnswer, RuleSections.eoptionSection, "Color / Finish", "Paint Color")) = "A-23 gentek black"
         End If
 
         ' The brown and black checks are independent. If one answer is brown and the other
@@ -83,10 +83,10 @@ Partial Public Class GeneratedScript_BillOfMaterials
         End If
 
         oRule.SetMainProperties(88303, 0, 0, 193, 0, 0)
-        bPassesConditions = Not (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV7_ColorFinish_PaintColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV7_ColorFinish_PaintColorAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Color / Finish", "Paint Color")) = "A-19 gentek commercial brown")
-        bPassesConditions = bPassesConditions AndAlso Not (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV7_ColorFinish_PaintColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV7_ColorFinish_PaintColorAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Color / Finish", "Paint Color")) = "A-23 gentek black")
-        bPassesConditions = bPassesConditions AndAlso Not (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV8_ColorFinish_ExteriorColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV8_ColorFinish_ExteriorColorAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Color / Finish", "Exterior Color")) = "A-19 gentek commercial brown")
-        bPassesConditions = bPassesConditions AndAlso Not (CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV8_ColorFinish_ExteriorColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV8_ColorFinish_ExteriorColorAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Color / Finish", "Exterior Color")) = "A-23 gentek black")
+        bPassesConditions = Not (CSRuleVariableValue(oRule, New RuleVariable("QV7_ColorFinish_PaintColorAnswer", RuleVariableTypes.Name, winProps.QV7_ColorFinish_PaintColorAnswer, RuleSections.eoptionSection, "Color / Finish", "Paint Color")) = "A-19 gentek commercial brown")
+        bPassesConditions = bPassesConditions AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV7_ColorFinish_PaintColorAnswer", RuleVariableTypes.Name, winProps.QV7_ColorFinish_PaintColorAnswer, RuleSections.eoptionSection, "Color / Finish", "Paint Color")) = "A-23 gentek black")
+        bPassesConditions = bPassesConditions AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Name, winProps.QV8_ColorFinish_ExteriorColorAnswer, RuleSections.eoptionSection, "Color / Finish", "Exterior Color")) = "A-19 gentek commercial brown")
+        bPassesConditions = bPassesConditions AndAlso Not (CSRuleVariableValue(oRule, New RuleVariable("QV8_ColorFinish_ExteriorColorAnswer", RuleVariableTypes.Name, winProps.QV8_ColorFinish_ExteriorColorAnswer, RuleSections.eoptionSection, "Color / Finish", "Exterior Color")) = "A-23 gentek black")
 
         ' This is the exact negation of the brown and black checks above, so "VW" appears only
         ' when neither BR nor BK was appended.
@@ -147,7 +147,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         If bPassesConditions = True Then
 
             oRule.SetLookupProperties(335, 382, "Frame PVC Color Code (EntranceDoor)")
-            sLayer = CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV2_ColorFinish_FrameOptionsColorAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV2_ColorFinish_FrameOptionsColorAnswer, NonCS_BillOfMaterials.RuleSections.ematerialSection, "Color / Finish", "Frame Options Color"))
+            sLayer = CSRuleVariableValue(oRule, New RuleVariable("QV2_ColorFinish_FrameOptionsColorAnswer", RuleVariableTypes.Name, winProps.QV2_ColorFinish_FrameOptionsColorAnswer, RuleSections.ematerialSection, "Color / Finish", "Frame Options Color"))
 
             PartIDValue = Me.DataAccess.LookupAttribute(sLayer, String.Empty, String.Empty, "382")
 
@@ -207,15 +207,15 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' Only the four assemblies that also gate R80121 qualify, and only with transom frame
         ' material "Welded PVC". AndAlso short-circuits, so the transom answer is read only
         ' for the assembly that matches.
-        bPassesConditions = AssemblyID = 79 AndAlso CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV6_Frame_TransomFrameMaterialAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV6_Frame_TransomFrameMaterialAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Frame", "Transom Frame Material")) = "Welded PVC"
+        bPassesConditions = AssemblyID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_TransomFrameMaterialAnswer", RuleVariableTypes.Name, winProps.QV6_Frame_TransomFrameMaterialAnswer, RuleSections.eoptionSection, "Frame", "Transom Frame Material")) = "Welded PVC"
         If bPassesConditions = False Then
-            bPassesConditions = AssemblyID = 124 AndAlso CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV6_Frame_TransomFrameMaterialAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV6_Frame_TransomFrameMaterialAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Frame", "Transom Frame Material")) = "Welded PVC"
+            bPassesConditions = AssemblyID = 124 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_TransomFrameMaterialAnswer", RuleVariableTypes.Name, winProps.QV6_Frame_TransomFrameMaterialAnswer, RuleSections.eoptionSection, "Frame", "Transom Frame Material")) = "Welded PVC"
         End If
         If bPassesConditions = False Then
-            bPassesConditions = AssemblyID = 80 AndAlso CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV6_Frame_TransomFrameMaterialAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV6_Frame_TransomFrameMaterialAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Frame", "Transom Frame Material")) = "Welded PVC"
+            bPassesConditions = AssemblyID = 80 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_TransomFrameMaterialAnswer", RuleVariableTypes.Name, winProps.QV6_Frame_TransomFrameMaterialAnswer, RuleSections.eoptionSection, "Frame", "Transom Frame Material")) = "Welded PVC"
         End If
         If bPassesConditions = False Then
-            bPassesConditions = AssemblyID = 125 AndAlso CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV6_Frame_TransomFrameMaterialAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV6_Frame_TransomFrameMaterialAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Frame", "Transom Frame Material")) = "Welded PVC"
+            bPassesConditions = AssemblyID = 125 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_TransomFrameMaterialAnswer", RuleVariableTypes.Name, winProps.QV6_Frame_TransomFrameMaterialAnswer, RuleSections.eoptionSection, "Frame", "Transom Frame Material")) = "Welded PVC"
         End If
         ' R82550 replaces rc instead of appending, so for welded PVC transoms everything built
         ' above is dropped: the HA___ prefix, the colour code or W, VIC and the custom value.
@@ -232,8 +232,8 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
         ' All three must hold: transom product type, operation "Transom" and frame material
         ' "Wood". AndAlso stops reading answers once one fails.
-        Dim bPassesConditions As Boolean = (winProps.iPType = WeltaRia.ProductTypes._Transoms AndAlso CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV4_UnitType_OperationVentingAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV4_UnitType_OperationVentingAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Unit Type", "Operation / Venting")) = "Transom")
-        bPassesConditions = bPassesConditions AndAlso CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV6_Frame_TransomFrameMaterialAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV6_Frame_TransomFrameMaterialAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Frame", "Transom Frame Material")) = "Wood"
+        Dim bPassesConditions As Boolean = (winProps.iPType = WeltaRia.ProductTypes._Transoms AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV4_UnitType_OperationVentingAnswer", RuleVariableTypes.Name, winProps.QV4_UnitType_OperationVentingAnswer, RuleSections.eoptionSection, "Unit Type", "Operation / Venting")) = "Transom")
+        bPassesConditions = bPassesConditions AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV6_Frame_TransomFrameMaterialAnswer", RuleVariableTypes.Name, winProps.QV6_Frame_TransomFrameMaterialAnswer, RuleSections.eoptionSection, "Frame", "Transom Frame Material")) = "Wood"
         If bPassesConditions = True Then
             PartIDValue = "W"
             rc = rc & PartIDValue
@@ -262,10 +262,10 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' gives "11", and anything larger gives "13". Exactly one code is appended when the
         ' jamb answer is "Other (Jamb Extension Included)", and none otherwise. For example,
         ' 9.5 gives "AA___WVIC10" and exactly 8.9375 gives "AA___WVIC9".
-        bPassesConditions = CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV7_Frame_JambWidthAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV7_Frame_JambWidthAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Frame", "Jamb Width")) = "Other (Jamb Extension Included)"
+        bPassesConditions = CSRuleVariableValue(oRule, New RuleVariable("QV7_Frame_JambWidthAnswer", RuleVariableTypes.Name, winProps.QV7_Frame_JambWidthAnswer, RuleSections.eoptionSection, "Frame", "Jamb Width")) = "Other (Jamb Extension Included)"
         ' The float is passed as text and the returned value is compared with a Double, which
         ' relies on Option Strict Off to convert it back to a number.
-        bPassesConditions = bPassesConditions AndAlso CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV8_Frame_CustomJambOverallWidthFloatValue", NonCS_BillOfMaterials.RuleVariableTypes.Name, CStr(winProps.QV8_Frame_CustomJambOverallWidthFloatValue), NonCS_BillOfMaterials.RuleSections.eoptionSection, "Frame", "Custom Jamb Overall Width")) <= 8.9375
+        bPassesConditions = bPassesConditions AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Frame_CustomJambOverallWidthFloatValue", RuleVariableTypes.Name, CStr(winProps.QV8_Frame_CustomJambOverallWidthFloatValue), RuleSections.eoptionSection, "Frame", "Custom Jamb Overall Width")) <= 8.9375
         If bPassesConditions = True Then
             PartIDValue = "9"
             rc = rc & PartIDValue
@@ -274,11 +274,11 @@ Partial Public Class GeneratedScript_BillOfMaterials
         End If
         oRule.SetMainProperties(82552, 0, 0, 198, 0, 0)
 
-        bPassesConditions = CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV7_Frame_JambWidthAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV7_Frame_JambWidthAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Frame", "Jamb Width")) = "Other (Jamb Extension Included)"
+        bPassesConditions = CSRuleVariableValue(oRule, New RuleVariable("QV7_Frame_JambWidthAnswer", RuleVariableTypes.Name, winProps.QV7_Frame_JambWidthAnswer, RuleSections.eoptionSection, "Frame", "Jamb Width")) = "Other (Jamb Extension Included)"
         ' The lower bound is exclusive and equals the upper bound of the "9" rule, so a
         ' boundary width falls into one range only.
-        bPassesConditions = bPassesConditions AndAlso CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV8_Frame_CustomJambOverallWidthFloatValue", NonCS_BillOfMaterials.RuleVariableTypes.Name, CStr(winProps.QV8_Frame_CustomJambOverallWidthFloatValue), NonCS_BillOfMaterials.RuleSections.eoptionSection, "Frame", "Custom Jamb Overall Width")) > 8.9375
-        bPassesConditions = bPassesConditions AndAlso CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV8_Frame_CustomJambOverallWidthFloatValue", NonCS_BillOfMaterials.RuleVariableTypes.Name, CStr(winProps.QV8_Frame_CustomJambOverallWidthFloatValue), NonCS_BillOfMaterials.RuleSections.eoptionSection, "Frame", "Custom Jamb Overall Width")) <= 9.9375
+        bPassesConditions = bPassesConditions AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Frame_CustomJambOverallWidthFloatValue", RuleVariableTypes.Name, CStr(winProps.QV8_Frame_CustomJambOverallWidthFloatValue), RuleSections.eoptionSection, "Frame", "Custom Jamb Overall Width")) > 8.9375
+        bPassesConditions = bPassesConditions AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Frame_CustomJambOverallWidthFloatValue", RuleVariableTypes.Name, CStr(winProps.QV8_Frame_CustomJambOverallWidthFloatValue), RuleSections.eoptionSection, "Frame", "Custom Jamb Overall Width")) <= 9.9375
         If bPassesConditions = True Then
             PartIDValue = "10"
             rc = rc & PartIDValue
@@ -287,9 +287,9 @@ Partial Public Class GeneratedScript_BillOfMaterials
         End If
         oRule.SetMainProperties(82553, 0, 0, 198, 0, 0)
 
-        bPassesConditions = CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV7_Frame_JambWidthAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV7_Frame_JambWidthAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Frame", "Jamb Width")) = "Other (Jamb Extension Included)"
-        bPassesConditions = bPassesConditions AndAlso CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV8_Frame_CustomJambOverallWidthFloatValue", NonCS_BillOfMaterials.RuleVariableTypes.Name, CStr(winProps.QV8_Frame_CustomJambOverallWidthFloatValue), NonCS_BillOfMaterials.RuleSections.eoptionSection, "Frame", "Custom Jamb Overall Width")) > 9.9375
-        bPassesConditions = bPassesConditions AndAlso CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV8_Frame_CustomJambOverallWidthFloatValue", NonCS_BillOfMaterials.RuleVariableTypes.Name, CStr(winProps.QV8_Frame_CustomJambOverallWidthFloatValue), NonCS_BillOfMaterials.RuleSections.eoptionSection, "Frame", "Custom Jamb Overall Width")) <= 11.9375
+        bPassesConditions = CSRuleVariableValue(oRule, New RuleVariable("QV7_Frame_JambWidthAnswer", RuleVariableTypes.Name, winProps.QV7_Frame_JambWidthAnswer, RuleSections.eoptionSection, "Frame", "Jamb Width")) = "Other (Jamb Extension Included)"
+        bPassesConditions = bPassesConditions AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Frame_CustomJambOverallWidthFloatValue", RuleVariableTypes.Name, CStr(winProps.QV8_Frame_CustomJambOverallWidthFloatValue), RuleSections.eoptionSection, "Frame", "Custom Jamb Overall Width")) > 9.9375
+        bPassesConditions = bPassesConditions AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Frame_CustomJambOverallWidthFloatValue", RuleVariableTypes.Name, CStr(winProps.QV8_Frame_CustomJambOverallWidthFloatValue), RuleSections.eoptionSection, "Frame", "Custom Jamb Overall Width")) <= 11.9375
         If bPassesConditions = True Then
             PartIDValue = "11"
             rc = rc & PartIDValue
@@ -298,8 +298,8 @@ Partial Public Class GeneratedScript_BillOfMaterials
         End If
         oRule.SetMainProperties(82554, 0, 0, 198, 0, 0)
 
-        bPassesConditions = CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV7_Frame_JambWidthAnswer", NonCS_BillOfMaterials.RuleVariableTypes.Name, winProps.QV7_Frame_JambWidthAnswer, NonCS_BillOfMaterials.RuleSections.eoptionSection, "Frame", "Jamb Width")) = "Other (Jamb Extension Included)"
-        bPassesConditions = bPassesConditions AndAlso CSRuleVariableValue(oRule, New NonCS_BillOfMaterials.RuleVariable("QV8_Frame_CustomJambOverallWidthFloatValue", NonCS_BillOfMaterials.RuleVariableTypes.Name, CStr(winProps.QV8_Frame_CustomJambOverallWidthFloatValue), NonCS_BillOfMaterials.RuleSections.eoptionSection, "Frame", "Custom Jamb Overall Width")) > 11.9375
+        bPassesConditions = CSRuleVariableValue(oRule, New RuleVariable("QV7_Frame_JambWidthAnswer", RuleVariableTypes.Name, winProps.QV7_Frame_JambWidthAnswer, RuleSections.eoptionSection, "Frame", "Jamb Width")) = "Other (Jamb Extension Included)"
+        bPassesConditions = bPassesConditions AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Frame_CustomJambOverallWidthFloatValue", RuleVariableTypes.Name, CStr(winProps.QV8_Frame_CustomJambOverallWidthFloatValue), RuleSections.eoptionSection, "Frame", "Custom Jamb Overall Width")) > 11.9375
         If bPassesConditions = True Then
             PartIDValue = "13"
             rc = rc & PartIDValue

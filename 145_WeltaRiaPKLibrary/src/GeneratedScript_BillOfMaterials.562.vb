@@ -309,13 +309,13 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' part 297. OrElse stops at the first match. Each comparison is an exact string match
         ' against the menu answer text.
         If ((PartID = 297) _
-                    AndAlso (Me.CSRuleVariableValue(oRule, New RuleVariable("QV7_Frame_BrickmouldorNailFinAnswer", WeltaRia.DataAccessInterface.RuleVariableTypes.NumericMenuRuleVariableType, winProps.QV7_Frame_BrickmouldorNailFinAnswer, WeltaRia.DataAccessInterface.RuleSections.Frame, "Frame", "Brickmould or Nail Fin")) = "PVC Capped Wood Brickmould, 1 1/2""")) _
+                    AndAlso (Me.CSRuleVariableValue(oRule, New RuleVariable("QV7_Frame_BrickmouldorNailFinAnswer", RuleVariableTypes.NumericMenuRuleVariableType, winProps.QV7_Frame_BrickmouldorNailFinAnswer, RuleSections.Frame, "Frame", "Brickmould or Nail Fin")) = "PVC Capped Wood Brickmould, 1 1/2""")) _
                     OrElse ((PartID = 297) _
-                    AndAlso (Me.CSRuleVariableValue(oRule, New RuleVariable("QV7_Frame_BrickmouldorNailFinAnswer", WeltaRia.DataAccessInterface.RuleVariableTypes.NumericMenuRuleVariableType, winProps.QV7_Frame_BrickmouldorNailFinAnswer, WeltaRia.DataAccessInterface.RuleSections.Frame, "Frame", "Brickmould or Nail Fin")) = "2"" Wood Brickmould")) _
+                    AndAlso (Me.CSRuleVariableValue(oRule, New RuleVariable("QV7_Frame_BrickmouldorNailFinAnswer", RuleVariableTypes.NumericMenuRuleVariableType, winProps.QV7_Frame_BrickmouldorNailFinAnswer, RuleSections.Frame, "Frame", "Brickmould or Nail Fin")) = "2"" Wood Brickmould")) _
                     OrElse ((PartID = 297) _
-                    AndAlso (Me.CSRuleVariableValue(oRule, New RuleVariable("QV7_Frame_BrickmouldorNailFinAnswer", WeltaRia.DataAccessInterface.RuleVariableTypes.NumericMenuRuleVariableType, winProps.QV7_Frame_BrickmouldorNailFinAnswer, WeltaRia.DataAccessInterface.RuleSections.Frame, "Frame", "Brickmould or Nail Fin")) = "Contour PVC Capped Wood Brickmould 2""")) _
+                    AndAlso (Me.CSRuleVariableValue(oRule, New RuleVariable("QV7_Frame_BrickmouldorNailFinAnswer", RuleVariableTypes.NumericMenuRuleVariableType, winProps.QV7_Frame_BrickmouldorNailFinAnswer, RuleSections.Frame, "Frame", "Brickmould or Nail Fin")) = "Contour PVC Capped Wood Brickmould 2""")) _
                     OrElse ((PartID = 297) _
-                    AndAlso (Me.CSRuleVariableValue(oRule, New RuleVariable("QV7_Frame_BrickmouldorNailFinAnswer", WeltaRia.DataAccessInterface.RuleVariableTypes.NumericMenuRuleVariableType, winProps.QV7_Frame_BrickmouldorNailFinAnswer, WeltaRia.DataAccessInterface.RuleSections.Frame, "Frame", "Brickmould or Nail Fin")) = "Wood Brickmould, 1 1/2""")) Then
+                    AndAlso (Me.CSRuleVariableValue(oRule, New RuleVariable("QV7_Frame_BrickmouldorNailFinAnswer", RuleVariableTypes.NumericMenuRuleVariableType, winProps.QV7_Frame_BrickmouldorNailFinAnswer, RuleSections.Frame, "Frame", "Brickmould or Nail Fin")) = "Wood Brickmould, 1 1/2""")) Then
             retval = "0.125"
             If (Me.FormatAsSingle(rc, originalLength) = True) Then
                 If (Me.FormatAsSingle(retval, dimDelta) = True) Then
@@ -335,9 +335,9 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' "Contour PVC Capped Wood Brickmould 2"" is also in the list above. That choice gets both
         ' 0.125 and 1 added, 1.125 in total.
         If ((PartID = 297) _
-                    AndAlso (Me.CSRuleVariableValue(oRule, New RuleVariable("QV7_Frame_BrickmouldorNailFinAnswer", WeltaRia.DataAccessInterface.RuleVariableTypes.NumericMenuRuleVariableType, winProps.QV7_Frame_BrickmouldorNailFinAnswer, WeltaRia.DataAccessInterface.RuleSections.Frame, "Frame", "Brickmould or Nail Fin")) = "PVC Capped Wood Brickmould, Ext Sill 2""")) _
+                    AndAlso (Me.CSRuleVariableValue(oRule, New RuleVariable("QV7_Frame_BrickmouldorNailFinAnswer", RuleVariableTypes.NumericMenuRuleVariableType, winProps.QV7_Frame_BrickmouldorNailFinAnswer, RuleSections.Frame, "Frame", "Brickmould or Nail Fin")) = "PVC Capped Wood Brickmould, Ext Sill 2""")) _
                     OrElse ((PartID = 297) _
-                    AndAlso (Me.CSRuleVariableValue(oRule, New RuleVariable("QV7_Frame_BrickmouldorNailFinAnswer", WeltaRia.DataAccessInterface.RuleVariableTypes.NumericMenuRuleVariableType, winProps.QV7_Frame_BrickmouldorNailFinAnswer, WeltaRia.DataAccessInterface.RuleSections.Frame, "Frame", "Brickmould or Nail Fin")) = "Contour PVC Capped Wood Brickmould 2""")) Then
+                    AndAlso (Me.CSRuleVariableValue(oRule, New RuleVariable("QV7_Frame_BrickmouldorNailFinAnswer", RuleVariableTypes.NumericMenuRuleVariableType, winProps.QV7_Frame_BrickmouldorNailFinAnswer, RuleSections.Frame, "Frame", "Brickmould or Nail Fin")) = "Contour PVC Capped Wood Brickmould 2""")) Then
             retval = "1"
             If (Me.FormatAsSingle(rc, originalLength) = True) Then
                 If (Me.FormatAsSingle(retval, dimDelta) = True) Then

@@ -59,14 +59,14 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' The IsNullOrEmpty test short-circuits before IndexOf, so a Nothing answer counts as
         ' no vent and does not throw. This door-then-sidelite no-vent test guards the
         ' thickness, the glazing method, the space after it and the energy rating.
-        b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Standard Glazing Method")))) AndAlso _
-            CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Standard Glazing Method")).IndexOf("Vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
+        b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, RuleSections.Undefined, "Door Panel", "Standard Glazing Method")))) AndAlso _
+            CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, RuleSections.Undefined, "Door Panel", "Standard Glazing Method")).IndexOf("Vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
 
         If b Then
             ' The sidelite is only checked when the door passed, so both answers must be free
             ' of "vent" for the block below to run.
-            b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")))) AndAlso _
-                CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")).IndexOf("Vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
+            b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")))) AndAlso _
+                CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")).IndexOf("Vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
         End If
         If b Then
             ' This closes the height with an inch mark and then adds the thickness. With width
@@ -88,12 +88,12 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
         ' The lowercase "vent" here makes no difference: the comparison ignores case, so this
         ' is the same test as the "Vent" checks.
-        b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Standard Glazing Method")))) AndAlso _
-            CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Standard Glazing Method")).IndexOf("vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
+        b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, RuleSections.Undefined, "Door Panel", "Standard Glazing Method")))) AndAlso _
+            CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, RuleSections.Undefined, "Door Panel", "Standard Glazing Method")).IndexOf("vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
 
         If b Then
-            b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")))) AndAlso _
-                CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")).IndexOf("vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
+            b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")))) AndAlso _
+                CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")).IndexOf("vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
         End If
         If b Then
             sReturn = Me.GetOtherAssemblyInstructionValue(oAttributes, "Current Assembly", "Glass Glazing Method")
@@ -104,12 +104,12 @@ Partial Public Class GeneratedScript_BillOfMaterials
         oRule.SetMainProperties(62749, 0, 0, 215, 417, 0)
         ' This adds the space after the glazing method, under the same no-vent test, so the
         ' space and the method appear together.
-        b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Standard Glazing Method")))) AndAlso _
-            CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Standard Glazing Method")).IndexOf("Vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
+        b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, RuleSections.Undefined, "Door Panel", "Standard Glazing Method")))) AndAlso _
+            CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, RuleSections.Undefined, "Door Panel", "Standard Glazing Method")).IndexOf("Vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
 
         If b Then
-            b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")))) AndAlso _
-                CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")).IndexOf("Vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
+            b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")))) AndAlso _
+                CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")).IndexOf("Vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
         End If
         If b Then
             rc += " "
@@ -168,12 +168,12 @@ Partial Public Class GeneratedScript_BillOfMaterials
         End If
         oRule.SetMainProperties(60610, 0, 0, 215, 417, 0)
 
-        b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Standard Glazing Method")))) AndAlso _
-            CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Standard Glazing Method")).IndexOf("Vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
+        b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, RuleSections.Undefined, "Door Panel", "Standard Glazing Method")))) AndAlso _
+            CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, RuleSections.Undefined, "Door Panel", "Standard Glazing Method")).IndexOf("Vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
 
         If b Then
-            b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")))) AndAlso _
-                CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")).IndexOf("Vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
+            b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")))) AndAlso _
+                CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")).IndexOf("Vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
         End If
 
         ' The energy rating and the space after it use the same no-vent test as the thickness
@@ -193,22 +193,22 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' glazing method must have no vent, and the door strength answer must be non-empty and
         ' end in "ed" in any case. A Slider never passes this branch.
         b = Not ((winProps.iPType = WeltaRia.ProductTypes.Slider) OrElse _
-            ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Standard Glazing Method")))) AndAlso _
-            CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Standard Glazing Method")).IndexOf("vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0))
+            ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, RuleSections.Undefined, "Door Panel", "Standard Glazing Method")))) AndAlso _
+            CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, RuleSections.Undefined, "Door Panel", "Standard Glazing Method")).IndexOf("vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0))
         If b Then
-            b = (Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV27_DoorPanel_StandardGlassStrengthAnswer", RuleVariableTypes.Expression, winProps.QV27_DoorPanel_StandardGlassStrengthAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Standard Glass Strength")))) AndAlso _
-                CSRuleVariableValue(oRule, New RuleVariable("QV27_DoorPanel_StandardGlassStrengthAnswer", RuleVariableTypes.Expression, winProps.QV27_DoorPanel_StandardGlassStrengthAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Standard Glass Strength")).EndsWith("ed", System.StringComparison.InvariantCultureIgnoreCase)
+            b = (Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV27_DoorPanel_StandardGlassStrengthAnswer", RuleVariableTypes.Expression, winProps.QV27_DoorPanel_StandardGlassStrengthAnswer, RuleSections.Undefined, "Door Panel", "Standard Glass Strength")))) AndAlso _
+                CSRuleVariableValue(oRule, New RuleVariable("QV27_DoorPanel_StandardGlassStrengthAnswer", RuleVariableTypes.Expression, winProps.QV27_DoorPanel_StandardGlassStrengthAnswer, RuleSections.Undefined, "Door Panel", "Standard Glass Strength")).EndsWith("ed", System.StringComparison.InvariantCultureIgnoreCase)
         End If
 
         ' This runs whenever the door branch failed. It can only succeed for a Slider, and it
         ' uses the sidelite glazing method and sidelite strength in the same roles.
         If Not (b) Then
             b = Not ((winProps.iPType <> WeltaRia.ProductTypes.Slider) OrElse _
-                ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")))) AndAlso _
-                CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")).IndexOf("vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0))
+                ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")))) AndAlso _
+                CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")).IndexOf("vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0))
             If b Then
-                b = (Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV28_SidelitePanel_SideliteStandardGlassStrengthAnswer", RuleVariableTypes.Expression, winProps.QV28_SidelitePanel_SideliteStandardGlassStrengthAnswer, WeltaRia.RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glass Strength")))) AndAlso _
-                    CSRuleVariableValue(oRule, New RuleVariable("QV28_SidelitePanel_SideliteStandardGlassStrengthAnswer", RuleVariableTypes.Expression, winProps.QV28_SidelitePanel_SideliteStandardGlassStrengthAnswer, WeltaRia.RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glass Strength")).EndsWith("ed", System.StringComparison.InvariantCultureIgnoreCase)
+                b = (Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV28_SidelitePanel_SideliteStandardGlassStrengthAnswer", RuleVariableTypes.Expression, winProps.QV28_SidelitePanel_SideliteStandardGlassStrengthAnswer, RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glass Strength")))) AndAlso _
+                    CSRuleVariableValue(oRule, New RuleVariable("QV28_SidelitePanel_SideliteStandardGlassStrengthAnswer", RuleVariableTypes.Expression, winProps.QV28_SidelitePanel_SideliteStandardGlassStrengthAnswer, RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glass Strength")).EndsWith("ed", System.StringComparison.InvariantCultureIgnoreCase)
             End If
         End If
 
@@ -261,9 +261,9 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' These are plain = comparisons against exact strings, unlike the ignore-case vent
         ' checks. In VB a Nothing string compares equal to an empty string, so a missing
         ' answer fails these tests rather than throwing.
-        b = (CSRuleVariableValue(oRule, New RuleVariable("QV21_DoorPanel_DoorGlassFamilyAnswer", RuleVariableTypes.Expression, winProps.QV21_DoorPanel_DoorGlassFamilyAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Door Glass Family")) = "Standard Complete Line") AndAlso (CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Standard Glazing Method")) = "Double Sealed Unit")
+        b = (CSRuleVariableValue(oRule, New RuleVariable("QV21_DoorPanel_DoorGlassFamilyAnswer", RuleVariableTypes.Expression, winProps.QV21_DoorPanel_DoorGlassFamilyAnswer, RuleSections.Undefined, "Door Panel", "Door Glass Family")) = "Standard Complete Line") AndAlso (CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, RuleSections.Undefined, "Door Panel", "Standard Glazing Method")) = "Double Sealed Unit")
         If b Then
-            b = (CSRuleVariableValue(oRule, New RuleVariable("QV29_DoorPanel_GlassSizeAnswer", RuleVariableTypes.Expression, winProps.QV29_DoorPanel_GlassSizeAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Glass Size")) = "22 x 9")
+            b = (CSRuleVariableValue(oRule, New RuleVariable("QV29_DoorPanel_GlassSizeAnswer", RuleVariableTypes.Expression, winProps.QV29_DoorPanel_GlassSizeAnswer, RuleSections.Undefined, "Door Panel", "Glass Size")) = "22 x 9")
         End If
 
         ' Only iGPI 10 suppresses the MURANO tag. iGPI 0 and 100 do not, so the tag can appear
@@ -316,28 +316,28 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' method must have no vent, and the door glazing type must be anything but "Custom
         ' Door Glass".
         b = Not ((winProps.iPType = WeltaRia.ProductTypes.Slider) OrElse _
-            (CSRuleVariableValue(oRule, New RuleVariable("QV21_DoorPanel_DoorGlassFamilyAnswer", RuleVariableTypes.Expression, winProps.QV21_DoorPanel_DoorGlassFamilyAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Door Glass Family")) <> "Standard Complete Line"))
+            (CSRuleVariableValue(oRule, New RuleVariable("QV21_DoorPanel_DoorGlassFamilyAnswer", RuleVariableTypes.Expression, winProps.QV21_DoorPanel_DoorGlassFamilyAnswer, RuleSections.Undefined, "Door Panel", "Door Glass Family")) <> "Standard Complete Line"))
         If b Then
-            b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Standard Glazing Method")))) AndAlso _
-                CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Standard Glazing Method")).IndexOf("Vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
+            b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, RuleSections.Undefined, "Door Panel", "Standard Glazing Method")))) AndAlso _
+                CSRuleVariableValue(oRule, New RuleVariable("QV25_DoorPanel_StandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV25_DoorPanel_StandardGlazingMethodAnswer, RuleSections.Undefined, "Door Panel", "Standard Glazing Method")).IndexOf("Vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
         End If
         If b Then
-            b = (CSRuleVariableValue(oRule, New RuleVariable("QV22_DoorPanel_StandardGlazingTypeAnswer", RuleVariableTypes.Expression, winProps.QV22_DoorPanel_StandardGlazingTypeAnswer, WeltaRia.RuleSections.Undefined, "Door Panel", "Standard Glazing Type")) <> "Custom Door Glass")
+            b = (CSRuleVariableValue(oRule, New RuleVariable("QV22_DoorPanel_StandardGlazingTypeAnswer", RuleVariableTypes.Expression, winProps.QV22_DoorPanel_StandardGlazingTypeAnswer, RuleSections.Undefined, "Door Panel", "Standard Glazing Type")) <> "Custom Door Glass")
         End If
 
         ' This is the Slider branch. It is reached only when the door branch failed, and it
         ' tests the sidelite family, glazing method and glazing type in the same roles.
         If Not (b) Then
             b = Not ((winProps.iPType <> WeltaRia.ProductTypes.Slider) OrElse _
-                (CSRuleVariableValue(oRule, New RuleVariable("QV23_SidelitePanel_SideliteGlassFamilyAnswer", RuleVariableTypes.Expression, winProps.QV23_SidelitePanel_SideliteGlassFamilyAnswer, WeltaRia.RuleSections.Undefined, "Sidelite Panel", "Sidelite Glass Family")) <> "Standard Complete Line"))
+                (CSRuleVariableValue(oRule, New RuleVariable("QV23_SidelitePanel_SideliteGlassFamilyAnswer", RuleVariableTypes.Expression, winProps.QV23_SidelitePanel_SideliteGlassFamilyAnswer, RuleSections.Undefined, "Sidelite Panel", "Sidelite Glass Family")) <> "Standard Complete Line"))
             If b Then
-                b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")))) AndAlso _
-                    CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, WeltaRia.RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")).IndexOf("Vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
+                b = Not ((Not String.IsNullOrEmpty(CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")))) AndAlso _
+                    CSRuleVariableValue(oRule, New RuleVariable("QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer", RuleVariableTypes.Expression, winProps.QV26_SidelitePanel_SideliteStandardGlazingMethodAnswer, RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Method")).IndexOf("Vent", System.StringComparison.InvariantCultureIgnoreCase) >= 0)
             End If
             If b Then
                 ' The literal ends with a space and the comparison is exact, so only an answer
                 ' carrying that trailing space counts as custom here.
-                b = (CSRuleVariableValue(oRule, New RuleVariable("QV24_SidelitePanel_SideliteStandardGlazingTypeAnswer", RuleVariableTypes.Expression, winProps.QV24_SidelitePanel_SideliteStandardGlazingTypeAnswer, WeltaRia.RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Type")) <> "Custom Sidelite Glass ")
+                b = (CSRuleVariableValue(oRule, New RuleVariable("QV24_SidelitePanel_SideliteStandardGlazingTypeAnswer", RuleVariableTypes.Expression, winProps.QV24_SidelitePanel_SideliteStandardGlazingTypeAnswer, RuleSections.Undefined, "Sidelite Panel", "Sidelite Standard Glazing Type")) <> "Custom Sidelite Glass ")
             End If
         End If
 

@@ -634,8 +634,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         End Sub
     End Class
     Partial Private Class WindowInfo_WNAIE269
-        Public oWindow As AWindow
-        Public CFNotSet_ICAP162 As Boolean
+        ' oWindow, its constructor and CFNotSet_ICAP162 (starting True) are in GeneratedScript_BillOfMaterials.641.vb.
         Public CF_ICAP162 As Boolean
     End Class
 #End Region

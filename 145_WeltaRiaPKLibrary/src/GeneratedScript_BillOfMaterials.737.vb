@@ -4,17 +4,10 @@ Partial Public Class GeneratedScript_BillOfMaterials : Inherits NonCS_BillOfMate
 
 #Region "Private class for window info"
     Partial Private Class WindowInfo_WNPC578
-        Public oWindow As WeltaRia.AWindow
-#Region "Auto-Generated Other Information - Do Not Modify!"
+        ' Its fields (oWindow, the custom jamb width starting at 0) are declared in
+        ' GeneratedScript_BillOfMaterials.736.vb; this piece adds the constructor.
         ''' <summary>
-        ''' Starts at -1 rather than 0, so a rule can tell "never assigned" apart from a zero width.
-        ''' </summary>
-        Public QV4_Frame_CustomJambOverallWidthFloatValue As Single = -1
-#End Region
-
-        ''' <summary>
-        ''' Field initializers such as the -1 above run before this body, so the init steps start
-        ''' from -1. Any rule reading the width sees -1 on a window where nothing assigned it.
+        ''' Runs the other piece's init steps in order.
         ''' </summary>
         <WeltaRia.JitInPKCaching>
         Public Sub New(oWindow As WeltaRia.AWindow)

@@ -1,7 +1,7 @@
 Imports WeltaRia
 
 Partial Public Class GeneratedScript_BillOfMaterials
-    Inherits WeltaRia.NonCS_BillOfMaterials
+    Inherits NonCS_BillOfMaterials
 
 
     'Summary: Lock Station (182-750 or 750)

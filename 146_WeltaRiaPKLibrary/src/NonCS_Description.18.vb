@@ -9,8 +9,6 @@ Partial Public Class NonCS_Description
 	'Section Constants
 	'****************************
 
-	Protected Const MULL_THICKNESS_SUFFIX As String = """ thick"
-	Protected Const MULL_LENGTH_SUFFIX As String = """ length"
 
 #Region "RenameIs"
 	''' <summary>

@@ -396,7 +396,7 @@ Partial Public Class NonCS_Description
 
 		Public Function PrintSection(ByVal ShowSectionHeaderDefault As Boolean, ByVal AllEndLines As Boolean, ByRef LastItemEndsLine As Boolean) As String
 
-			Dim SecBuilder As New Text.StringBuilder
+			Dim SecBuilder As New System.Text.StringBuilder
 
 
 			' A Nothing HeaderVisible compared with True gives Nothing, which If treats as False.
@@ -483,7 +483,7 @@ Partial Public Class NonCS_Description
 					Else
 
 						Dim lstPrefixes As List(Of String) = dctSegments.Item(sPrintedSegment)
-						Dim prefBuilder As New Text.StringBuilder
+						Dim prefBuilder As New System.Text.StringBuilder
 						For ipref As Integer = 0 To lstPrefixes.Count - 1
 							Dim sPref As String = lstPrefixes(ipref)
 
@@ -596,7 +596,7 @@ Partial Public Class NonCS_Description
 		End Function
 
 
-		Private Sub AddLineFeeds(ByVal SecBuilder As Text.StringBuilder, ByVal AddSingleLine As Boolean)
+		Private Sub AddLineFeeds(ByVal SecBuilder As System.Text.StringBuilder, ByVal AddSingleLine As Boolean)
 
 			Dim iBreaksToAdd As Integer
 

@@ -7,7 +7,7 @@ Imports ZALDETIA.CommonLibrary
 Imports ZALDETIA.WindowLibrary
 Imports ZALDETIA.CommonConstantsLibrary
 Imports ZALDETIA.PriceProLibrary
-Imports ZALDETIA.CSSharedFunctionLibrary.CSSharedFunctions
+Imports WeltaRia.PKLibrary.CSSharedFunctions
 Imports WeltaRia.Data
 Imports WeltaRia.PKLibraryRuleBaseConstants
 Imports ZALDETIA.ClassLibrary

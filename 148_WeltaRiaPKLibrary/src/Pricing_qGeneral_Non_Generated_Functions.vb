@@ -123,8 +123,8 @@ Partial Public Class Pricing
 
 #Region "Transport Discount Buckets (FZ Only)"
 
-       Private Function CalculateTransportDiscountBucket(ByVal oC As VSACommon, ByVal itemPrice As Single) As NameValue.clsNameValue
-           Dim itemDiscount As New NameValue.clsNameValue("Transport Discount", 0)
+       Private Function CalculateTransportDiscountBucket(ByVal oC As VSACommon, ByVal itemPrice As Single) As ZALDETIA.CommonLibrary.NameValue.clsNameValue
+           Dim itemDiscount As New ZALDETIA.CommonLibrary.NameValue.clsNameValue("Transport Discount", 0)
 
            Try
                ' Resets the flag before the scan. The order counts as a door order as soon as one
@@ -179,7 +179,7 @@ Partial Public Class Pricing
                        Next
                        If bestDiscount.Level > 0 Then
                            Dim nGen0DollarAdditionalDiscountAmountFZ As Double = 0
-                           For Each oDiscount As NameValue.clsNameValueVisible In oC.Discounts
+                           For Each oDiscount As ZALDETIA.CommonLibrary.NameValue.clsNameValueVisible In oC.Discounts
                                If oDiscount.Name = "General Discount" Then
                                    ' If several General Discount entries exist, the last one
                                    ' wins.

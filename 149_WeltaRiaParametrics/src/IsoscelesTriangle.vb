@@ -7,7 +7,7 @@ Imports DorroTo.RenderControl.Primes
 ''' stack of outline layers, and records its glass panes in glass.
 ''' </summary>
 Public Class IsoscelesTriangle
-  Inherits WeltaRia.Parametrics.Parametric
+  Inherits WeltaRia.Parametric
 
   ''' <summary>
   ''' Layers are appended to oALLayers; the returned list is never filled.
@@ -24,7 +24,7 @@ Public Class IsoscelesTriangle
     ' An existing non-empty list is reused and refilled. A missing or empty one gets new panes
     ' appended at the end of the loop.
     If glass Is Nothing Then
-      glass = New WeltaRia.Parametrics.GlassList
+      glass = New WeltaRia.GlassList
       bAddGlass = True
     ElseIf glass.Count > 0 Then
       bAddGlass = False

@@ -461,7 +461,7 @@ Inherits WeltaRia.PKLibrary.NonCS_Pricing
             Width = winPMC.ContainingUnit.Width
             ' The surcharge is read from the price table by unit width alone; the second dimension
             ' passed is 0.
-            fRulePrice = DataAccess.LookupPricingDim("Slider Ren S2 Glass Option Low E", "0", Width, 0.0, 0, m_iPriceBookID)
+            fRulePrice = DataAccess.LookupPricingDim("Slider Ren S2 Glass Option Low E", "0", Width, 0.0F, 0, m_iPriceBookID)
 
             ' Adjust the price if needed based on input model number
             fInputModelNumberPrice = fRulePrice
@@ -490,7 +490,7 @@ Inherits WeltaRia.PKLibrary.NonCS_Pricing
 
             Dim Width As Single
             Width = winPMC.ContainingUnit.Width
-            fRulePrice = DataAccess.LookupPricingDim("Slider Ren S2 Glass Option Low E triple", "0", Width, 0.0, 0, m_iPriceBookID)
+            fRulePrice = DataAccess.LookupPricingDim("Slider Ren S2 Glass Option Low E triple", "0", Width, 0.0F, 0, m_iPriceBookID)
 
             ' Adjust the price if needed based on input model number
             fInputModelNumberPrice = fRulePrice
@@ -520,7 +520,7 @@ Inherits WeltaRia.PKLibrary.NonCS_Pricing
 
             Dim Width As Single
             Width = winPMC.ContainingUnit.Width
-            fRulePrice = DataAccess.LookupPricingDim("Slider Ren S2 Glass Option Low E triple OXO", "0", Width, 0.0, 0, m_iPriceBookID)
+            fRulePrice = DataAccess.LookupPricingDim("Slider Ren S2 Glass Option Low E triple OXO", "0", Width, 0.0F, 0, m_iPriceBookID)
 
             ' Adjust the price if needed based on input model number
             fInputModelNumberPrice = fRulePrice
@@ -544,7 +544,7 @@ Inherits WeltaRia.PKLibrary.NonCS_Pricing
 
             Dim Width As Single
             Width = winPMC.ContainingUnit.Width
-            fRulePrice = DataAccess.LookupPricingDim("Slider Ren S2 Glass Option Low E Quad", "0", Width, 0.0, 0, m_iPriceBookID)
+            fRulePrice = DataAccess.LookupPricingDim("Slider Ren S2 Glass Option Low E Quad", "0", Width, 0.0F, 0, m_iPriceBookID)
 
             ' Adjust the price if needed based on input model number
             fInputModelNumberPrice = fRulePrice

@@ -28,7 +28,7 @@ Partial Public Class GeneratedScript_Pricing
         'start primary question block
         If (winProps.DV24_FrameHeightValue <= 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODY Quad Door Base Price 7 610", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODY Quad Door Base Price 7 610", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             ' "=" replaces any earlier Base Price instead of adding to it. fPreMod equals the
             ' stored value, so the history entry shows the table price as both the step amount and
@@ -42,7 +42,7 @@ Partial Public Class GeneratedScript_Pricing
         ' leaves Base Price unset by this rule.
         If (winProps.DV24_FrameHeightValue > 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODY Quad Door Base Price 7 80", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODY Quad Door Base Price 7 80", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 88606, fPreMod, False)
@@ -139,7 +139,7 @@ Partial Public Class GeneratedScript_Pricing
         'start primary question block
         If (winProps.DV24_FrameHeightValue <= 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODYTMBR Quad Door Base Price 7 610", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODYTMBR Quad Door Base Price 7 610", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 88925, fPreMod, False)
@@ -147,7 +147,7 @@ Partial Public Class GeneratedScript_Pricing
 
         If (winProps.DV24_FrameHeightValue > 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODYTMBR Quad Door Base Price 5 80", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODYTMBR Quad Door Base Price 5 80", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 88924, fPreMod, False)
@@ -168,7 +168,7 @@ Partial Public Class GeneratedScript_Pricing
         'start primary question block
         If (winProps.DV24_FrameHeightValue <= 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODYOREA Quad Door Base Price 7 610", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODYOREA Quad Door Base Price 7 610", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 88961, fPreMod, False)
@@ -176,7 +176,7 @@ Partial Public Class GeneratedScript_Pricing
 
         If (winProps.DV24_FrameHeightValue > 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODYOREA Quad Door Base Price 7 80", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODYOREA Quad Door Base Price 7 80", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 88962, fPreMod, False)
@@ -197,7 +197,7 @@ Partial Public Class GeneratedScript_Pricing
         'start primary question block
         If (winProps.DV24_FrameHeightValue <= 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODYB6045 Quad Door Base Price 7 610", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODYB6045 Quad Door Base Price 7 610", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 89406, fPreMod, False)
@@ -205,7 +205,7 @@ Partial Public Class GeneratedScript_Pricing
 
         If (winProps.DV24_FrameHeightValue > 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODYB6045 Quad Door Base Price 7 80", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODYB6045 Quad Door Base Price 7 80", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 89407, fPreMod, False)
@@ -226,7 +226,7 @@ Partial Public Class GeneratedScript_Pricing
         'start primary question block
         If (winProps.DV24_FrameHeightValue <= 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODYNUA Quad Door Base Price 7 610", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODYNUA Quad Door Base Price 7 610", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 88946, fPreMod, False)
@@ -234,7 +234,7 @@ Partial Public Class GeneratedScript_Pricing
 
         If (winProps.DV24_FrameHeightValue > 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODYNUA Quad Door Base Price 7 80", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 ODYNUA Quad Door Base Price 7 80", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 88947, fPreMod, False)
@@ -314,7 +314,7 @@ Partial Public Class GeneratedScript_Pricing
         'start primary question block
         If (winProps.DV24_FrameHeightValue <= 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 BVE Double Doors Base Price 5 610", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 BVE Double Doors Base Price 5 610", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 88617, fPreMod, False)
@@ -322,7 +322,7 @@ Partial Public Class GeneratedScript_Pricing
 
         If (winProps.DV24_FrameHeightValue > 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 BVE Double Doors Base Price 5 80", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 BVE Double Doors Base Price 5 80", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 88618, fPreMod, False)
@@ -345,7 +345,7 @@ Partial Public Class GeneratedScript_Pricing
         'start primary question block
         If (winProps.DV24_FrameHeightValue <= 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 BVENUA Double Doors Base Price 5 610", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 BVENUA Double Doors Base Price 5 610", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 88832, fPreMod, False)
@@ -353,7 +353,7 @@ Partial Public Class GeneratedScript_Pricing
 
         If (winProps.DV24_FrameHeightValue > 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 BVENUA Double Doors Base Price 5 80", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 BVENUA Double Doors Base Price 5 80", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 88831, fPreMod, False)
@@ -374,7 +374,7 @@ Partial Public Class GeneratedScript_Pricing
         'start primary question block
         If (winProps.DV24_FrameHeightValue <= 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 BVE Double Doors Base Price 7 610", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 BVE Double Doors Base Price 7 610", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 88620, fPreMod, False)
@@ -382,7 +382,7 @@ Partial Public Class GeneratedScript_Pricing
 
         If (winProps.DV24_FrameHeightValue > 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 BVE Double Doors Base Price 7 80", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 BVE Double Doors Base Price 7 80", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 88621, fPreMod, False)
@@ -405,7 +405,7 @@ Partial Public Class GeneratedScript_Pricing
         'start primary question block
         If (winProps.DV24_FrameHeightValue <= 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 BVENUA Double Doors Base Price 7 610", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 BVENUA Double Doors Base Price 7 610", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 88835, fPreMod, False)
@@ -413,7 +413,7 @@ Partial Public Class GeneratedScript_Pricing
 
         If (winProps.DV24_FrameHeightValue > 81.5) Then
             fLkrAnswerDimension = winPMC.ContainingUnit.Width
-            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 BVENUA Double Doors Base Price 7 80", "0", fLkrAnswerDimension, 0.0, retcode, Me.m_iPriceBookID)
+            fLkrAnswerDimension = DataAccess.LookupPricingDim("2023 BVENUA Double Doors Base Price 7 80", "0", fLkrAnswerDimension, 0.0F, retcode, Me.m_iPriceBookID)
             fPreMod = fLkrAnswerDimension
             winPMC.SetPriceModValue("Base Price", fLkrAnswerDimension)
             AddPricingHistory("Base Price", fLkrAnswerDimension, iUnit, -1, -1, -1, "=", 88834, fPreMod, False)

@@ -15,7 +15,7 @@ As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
             ' The width is the lookup key. For a unit 72 wide, the table value at 72 becomes the
             ' base price.
             sngBasePrice = winpmc.ContainingUnit.Width
-            sngModValue = DataAccess.LookupPricingDim("2023 REN Double Doors Base Price 7 610", "0", sngBasePrice, 0.0, Nothing, m_iPriceBookID)
+            sngModValue = DataAccess.LookupPricingDim("2023 REN Double Doors Base Price 7 610", "0", sngBasePrice, 0.0F, Nothing, m_iPriceBookID)
 
             ' From here on sngBasePrice holds the looked-up price, not the width. Both price
             ' arguments of the history entry therefore carry the same value.
@@ -25,7 +25,7 @@ As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
         End If
         If winProps.DV24_FrameHeightValue > 81.5 Then
             sngBasePrice = winpmc.ContainingUnit.Width
-            sngModValue = DataAccess.LookupPricingDim("2023 REN Double Doors Base Price 7 80", "0", sngBasePrice, 0.0, Nothing, m_iPriceBookID)
+            sngModValue = DataAccess.LookupPricingDim("2023 REN Double Doors Base Price 7 80", "0", sngBasePrice, 0.0F, Nothing, m_iPriceBookID)
 
             sngBasePrice = sngModValue
             winPMC.SetPriceModValue("Base Price", sngModValue)
@@ -78,7 +78,7 @@ As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
         Dim sngBasePrice, sngModValue As Single
         If winProps.DV24_FrameHeightValue <= 81.5 Then
             sngBasePrice = winpmc.ContainingUnit.Width
-            sngModValue = DataAccess.LookupPricingDim("2023 RENRONA Double Doors Base Price 7 610", "0", sngBasePrice, 0.0, Nothing, m_iPriceBookID)
+            sngModValue = DataAccess.LookupPricingDim("2023 RENRONA Double Doors Base Price 7 610", "0", sngBasePrice, 0.0F, Nothing, m_iPriceBookID)
 
             sngBasePrice = sngModValue
             winPMC.SetPriceModValue("Base Price", sngModValue)
@@ -86,7 +86,7 @@ As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
         End If
         If winProps.DV24_FrameHeightValue > 81.5 Then
             sngBasePrice = winpmc.ContainingUnit.Width
-            sngModValue = DataAccess.LookupPricingDim("2023 RENRONA Double Doors Base Price 7 80", "0", sngBasePrice, 0.0, Nothing, m_iPriceBookID)
+            sngModValue = DataAccess.LookupPricingDim("2023 RENRONA Double Doors Base Price 7 80", "0", sngBasePrice, 0.0F, Nothing, m_iPriceBookID)
 
             sngBasePrice = sngModValue
             winPMC.SetPriceModValue("Base Price", sngModValue)
@@ -139,7 +139,7 @@ As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
         Dim sngBasePrice, sngModValue As Single
         If winProps.DV24_FrameHeightValue <= 81.5 Then
             sngBasePrice = winpmc.ContainingUnit.Width
-            sngModValue = DataAccess.LookupPricingDim("2023 REN Triple Door Base Price XOX 5 610", "0", sngBasePrice, 0.0, Nothing, m_iPriceBookID)
+            sngModValue = DataAccess.LookupPricingDim("2023 REN Triple Door Base Price XOX 5 610", "0", sngBasePrice, 0.0F, Nothing, m_iPriceBookID)
 
             sngBasePrice = sngModValue
             winPMC.SetPriceModValue("Base Price", sngModValue)
@@ -147,7 +147,7 @@ As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
         End If
         If winProps.DV24_FrameHeightValue > 81.5 Then
             sngBasePrice = winpmc.ContainingUnit.Width
-            sngModValue = DataAccess.LookupPricingDim("2023 REN Triple Door Base Price XOX 5 80", "0", sngBasePrice, 0.0, Nothing, m_iPriceBookID)
+            sngModValue = DataAccess.LookupPricingDim("2023 REN Triple Door Base Price XOX 5 80", "0", sngBasePrice, 0.0F, Nothing, m_iPriceBookID)
 
             sngBasePrice = sngModValue
             winPMC.SetPriceModValue("Base Price", sngModValue)
@@ -194,7 +194,7 @@ As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
         Dim sngBasePrice, sngModValue As Single
         If winProps.DV24_FrameHeightValue <= 81.5 Then
             sngBasePrice = winpmc.ContainingUnit.Width
-            sngModValue = DataAccess.LookupPricingDim("2023 RENRONA Triple Door Base Price XOX 5 610", "0", sngBasePrice, 0.0, Nothing, m_iPriceBookID)
+            sngModValue = DataAccess.LookupPricingDim("2023 RENRONA Triple Door Base Price XOX 5 610", "0", sngBasePrice, 0.0F, Nothing, m_iPriceBookID)
 
             sngBasePrice = sngModValue
             winPMC.SetPriceModValue("Base Price", sngModValue)
@@ -202,7 +202,7 @@ As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
         End If
         If winProps.DV24_FrameHeightValue > 81.5 Then
             sngBasePrice = winpmc.ContainingUnit.Width
-            sngModValue = DataAccess.LookupPricingDim("2023 RENRONA Triple Door Base Price XOX 5 80", "0", sngBasePrice, 0.0, Nothing, m_iPriceBookID)
+            sngModValue = DataAccess.LookupPricingDim("2023 RENRONA Triple Door Base Price XOX 5 80", "0", sngBasePrice, 0.0F, Nothing, m_iPriceBookID)
 
             sngBasePrice = sngModValue
             winPMC.SetPriceModValue("Base Price", sngModValue)
@@ -220,7 +220,7 @@ As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
         Dim sngBasePrice, sngModValue As Single
         If winProps.DV24_FrameHeightValue <= 81.5 Then
             sngBasePrice = winpmc.ContainingUnit.Width
-            sngModValue = DataAccess.LookupPricingDim("2023 REN Triple Door Base Price XOX 7 610", "0", sngBasePrice, 0.0, Nothing, m_iPriceBookID)
+            sngModValue = DataAccess.LookupPricingDim("2023 REN Triple Door Base Price XOX 7 610", "0", sngBasePrice, 0.0F, Nothing, m_iPriceBookID)
 
             sngBasePrice = sngModValue
             winPMC.SetPriceModValue("Base Price", sngModValue)
@@ -228,7 +228,7 @@ As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
         End If
         If winProps.DV24_FrameHeightValue > 81.5 Then
             sngBasePrice = winpmc.ContainingUnit.Width
-            sngModValue = DataAccess.LookupPricingDim("2023 REN Triple Door Base Price XOX 7 80", "0", sngBasePrice, 0.0, Nothing, m_iPriceBookID)
+            sngModValue = DataAccess.LookupPricingDim("2023 REN Triple Door Base Price XOX 7 80", "0", sngBasePrice, 0.0F, Nothing, m_iPriceBookID)
 
             sngBasePrice = sngModValue
             winPMC.SetPriceModValue("Base Price", sngModValue)
@@ -271,7 +271,7 @@ As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
         Dim sngBasePrice, sngModValue As Single
         If winProps.DV24_FrameHeightValue <= 81.5 Then
             sngBasePrice = winpmc.ContainingUnit.Width
-            sngModValue = DataAccess.LookupPricingDim("2023 RENRONA Triple Door Base Price XOX 7 610", "0", sngBasePrice, 0.0, Nothing, m_iPriceBookID)
+            sngModValue = DataAccess.LookupPricingDim("2023 RENRONA Triple Door Base Price XOX 7 610", "0", sngBasePrice, 0.0F, Nothing, m_iPriceBookID)
 
             sngBasePrice = sngModValue
             winPMC.SetPriceModValue("Base Price", sngModValue)
@@ -279,7 +279,7 @@ As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
         End If
         If winProps.DV24_FrameHeightValue > 81.5 Then
             sngBasePrice = winpmc.ContainingUnit.Width
-            sngModValue = DataAccess.LookupPricingDim("2023 RENRONA Triple Door Base Price XOX 7 80", "0", sngBasePrice, 0.0, Nothing, m_iPriceBookID)
+            sngModValue = DataAccess.LookupPricingDim("2023 RENRONA Triple Door Base Price XOX 7 80", "0", sngBasePrice, 0.0F, Nothing, m_iPriceBookID)
 
             sngBasePrice = sngModValue
             winPMC.SetPriceModValue("Base Price", sngModValue)
@@ -314,7 +314,7 @@ As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
         Dim sngBasePrice, sngModValue As Single
         If winProps.DV24_FrameHeightValue <= 81.5 Then
             sngBasePrice = winpmc.ContainingUnit.Width
-            sngModValue = DataAccess.LookupPricingDim("2023 REN Triple Door Base Price OXO 5 610", "0", sngBasePrice, 0.0, Nothing, m_iPriceBookID)
+            sngModValue = DataAccess.LookupPricingDim("2023 REN Triple Door Base Price OXO 5 610", "0", sngBasePrice, 0.0F, Nothing, m_iPriceBookID)
 
             sngBasePrice = sngModValue
             winPMC.SetPriceModValue("Base Price", sngModValue)
@@ -322,7 +322,7 @@ As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
         End If
         If winProps.DV24_FrameHeightValue > 81.5 Then
             sngBasePrice = winpmc.ContainingUnit.Width
-            sngModValue = DataAccess.LookupPricingDim("2023 REN Triple Door Base Price OXO 5 80", "0", sngBasePrice, 0.0, Nothing, m_iPriceBookID)
+            sngModValue = DataAccess.LookupPricingDim("2023 REN Triple Door Base Price OXO 5 80", "0", sngBasePrice, 0.0F, Nothing, m_iPriceBookID)
 
             sngBasePrice = sngModValue
             winPMC.SetPriceModValue("Base Price", sngModValue)
@@ -367,7 +367,7 @@ As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
         Dim sngBasePrice, sngModValue As Single
         If winProps.DV24_FrameHeightValue <= 81.5 Then
             sngBasePrice = winpmc.ContainingUnit.Width
-            sngModValue = DataAccess.LookupPricingDim("2023 RENRONA Triple Door Base Price OXO 5 610", "0", sngBasePrice, 0.0, Nothing, m_iPriceBookID)
+            sngModValue = DataAccess.LookupPricingDim("2023 RENRONA Triple Door Base Price OXO 5 610", "0", sngBasePrice, 0.0F, Nothing, m_iPriceBookID)
 
             sngBasePrice = sngModValue
             winPMC.SetPriceModValue("Base Price", sngModValue)
@@ -375,7 +375,7 @@ As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
         End If
         If winProps.DV24_FrameHeightValue > 81.5 Then
             sngBasePrice = winpmc.ContainingUnit.Width
-            sngModValue = DataAccess.LookupPricingDim("2023 RENRONA Triple Door Base Price OXO 5 80", "0", sngBasePrice, 0.0, Nothing, m_iPriceBookID)
+            sngModValue = DataAccess.LookupPricingDim("2023 RENRONA Triple Door Base Price OXO 5 80", "0", sngBasePrice, 0.0F, Nothing, m_iPriceBookID)
 
             sngBasePrice = sngModValue
             winPMC.SetPriceModValue("Base Price", sngModValue)

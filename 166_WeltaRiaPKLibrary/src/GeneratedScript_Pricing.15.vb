@@ -1,7 +1,7 @@
 Imports WeltaRia.VSAPKLibrary
 
 Partial Public Class GeneratedScript_Pricing
-   Inherits WeltaRia.VSAPKLibrary.NonCS_Pricing
+   Inherits NonCS_Pricing
 
 #Region "Script PriceBook ID: 1"
 

@@ -39,7 +39,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dOrigDimVal As Single
 
       ' get the dimension-based value
-        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.Unit, WeltaRia.Data.RoundingDirections.Closest, 0.01, WeltaRia.Data.RoundingDirections.Closest, 0.01, "Frame Width")
+        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Unit, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
       Dim lookupReturn As WeltaRia.Data.PricingReturnCodes
 
       ' The frame width is requested rounded to the closest 0.01, for example 30.456 becomes
@@ -70,7 +70,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dOrigDimVal As Single
 
       ' get the dimension-based value
-        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.Unit, WeltaRia.Data.RoundingDirections.Closest, 0.01, WeltaRia.Data.RoundingDirections.Closest, 0.01, "Frame Width")
+        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Unit, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
       Dim lookupReturn As WeltaRia.Data.PricingReturnCodes
 
       dblDimVal = Me.DataAccess.LookupPricingDim("Transom Rect Wood Pinhead H14-26", "0", dblDimVal, 0, lookupReturn, m_iPriceBookID)
@@ -96,7 +96,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dOrigDimVal As Single
 
       ' get the dimension-based value
-        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.Unit, WeltaRia.Data.RoundingDirections.Closest, 0.01, WeltaRia.Data.RoundingDirections.Closest, 0.01, "Frame Width")
+        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Unit, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
       Dim lookupReturn As WeltaRia.Data.PricingReturnCodes
 
       dblDimVal = Me.DataAccess.LookupPricingDim("Transom Rect Wood Glue Chip H14-26", "0", dblDimVal, 0, lookupReturn, m_iPriceBookID)
@@ -122,7 +122,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dOrigDimVal As Single
 
       ' get the dimension-based value
-        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.Unit, WeltaRia.Data.RoundingDirections.Closest, 0.01, WeltaRia.Data.RoundingDirections.Closest, 0.01, "Frame Width")
+        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Unit, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
       Dim lookupReturn As WeltaRia.Data.PricingReturnCodes
 
       dblDimVal = Me.DataAccess.LookupPricingDim("Transom Rect Wood Sandblast H14-26", "0", dblDimVal, 0, lookupReturn, m_iPriceBookID)
@@ -152,7 +152,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dOrigDimVal As Single
 
       ' get the dimension-based value
-        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.Unit, WeltaRia.Data.RoundingDirections.Closest, 0.01, WeltaRia.Data.RoundingDirections.Closest, 0.01, "Frame Width")
+        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Unit, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
       Dim lookupReturn As WeltaRia.Data.PricingReturnCodes
 
       dblDimVal = Me.DataAccess.LookupPricingDim("Transom Rect Wood Triple Low e H14-26", "0", dblDimVal, 0, lookupReturn, m_iPriceBookID)
@@ -204,7 +204,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dOrigDimVal As Single
 
       ' get the dimension-based value
-        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.Unit, WeltaRia.Data.RoundingDirections.Closest, 0.01, WeltaRia.Data.RoundingDirections.Closest, 0.01, "Frame Width")
+        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Unit, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
       Dim lookupReturn As WeltaRia.Data.PricingReturnCodes
 
       ' The table name is passed exactly as written, including its spelling. Changing the text
@@ -236,7 +236,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dOrigDimVal As Single
 
       ' get the dimension-based value
-        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.Unit, WeltaRia.Data.RoundingDirections.Closest, 0.01, WeltaRia.Data.RoundingDirections.Closest, 0.01, "Frame Width")
+        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Unit, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
       Dim lookupReturn As WeltaRia.Data.PricingReturnCodes
 
       dblDimVal = Me.DataAccess.LookupPricingDim("Transom Rect. Wood - Tempring Double H14-26", "0", dblDimVal, 0, lookupReturn, m_iPriceBookID)
@@ -282,7 +282,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dOrigDimVal As Single
 
       ' get the dimension-based value
-        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.Unit, WeltaRia.Data.RoundingDirections.Closest, 0.01, WeltaRia.Data.RoundingDirections.Closest, 0.01, "Frame Width")
+        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Unit, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
       Dim lookupReturn As WeltaRia.Data.PricingReturnCodes
 
       ' This uses the same lookup as in R74665, but against the H26-38 table.
@@ -309,7 +309,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dOrigDimVal As Single
 
       ' get the dimension-based value
-        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.Unit, WeltaRia.Data.RoundingDirections.Closest, 0.01, WeltaRia.Data.RoundingDirections.Closest, 0.01, "Frame Width")
+        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Unit, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
       Dim lookupReturn As WeltaRia.Data.PricingReturnCodes
 
       dblDimVal = Me.DataAccess.LookupPricingDim("Transom Rect Wood Sandblast H26-38", "0", dblDimVal, 0, lookupReturn, m_iPriceBookID)
@@ -335,7 +335,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dOrigDimVal As Single
 
       ' get the dimension-based value
-        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.Unit, WeltaRia.Data.RoundingDirections.Closest, 0.01, WeltaRia.Data.RoundingDirections.Closest, 0.01, "Frame Width")
+        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Unit, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
       Dim lookupReturn As WeltaRia.Data.PricingReturnCodes
 
       dblDimVal = Me.DataAccess.LookupPricingDim("Transom Rect Wood Pinhead H26-38", "0", dblDimVal, 0, lookupReturn, m_iPriceBookID)
@@ -361,7 +361,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dOrigDimVal As Single
 
       ' get the dimension-based value
-        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.Unit, WeltaRia.Data.RoundingDirections.Closest, 0.01, WeltaRia.Data.RoundingDirections.Closest, 0.01, "Frame Width")
+        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Unit, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
       Dim lookupReturn As WeltaRia.Data.PricingReturnCodes
 
       dblDimVal = Me.DataAccess.LookupPricingDim("Transom Rect Wood Glue Chip H26-38", "0", dblDimVal, 0, lookupReturn, m_iPriceBookID)
@@ -391,7 +391,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dOrigDimVal As Single
 
       ' get the dimension-based value
-        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.Unit, WeltaRia.Data.RoundingDirections.Closest, 0.01, WeltaRia.Data.RoundingDirections.Closest, 0.01, "Frame Width")
+        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Unit, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
       Dim lookupReturn As WeltaRia.Data.PricingReturnCodes
 
       dblDimVal = Me.DataAccess.LookupPricingDim("Transom Rect Wood Triple Low e H26-38", "0", dblDimVal, 0, lookupReturn, m_iPriceBookID)
@@ -442,7 +442,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dOrigDimVal As Single
 
       ' get the dimension-based value
-        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.Unit, WeltaRia.Data.RoundingDirections.Closest, 0.01, WeltaRia.Data.RoundingDirections.Closest, 0.01, "Frame Width")
+        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Unit, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
       Dim lookupReturn As WeltaRia.Data.PricingReturnCodes
 
       ' The H26-38 tempering tables are used here, and their names must match the price book
@@ -472,7 +472,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dOrigDimVal As Single
 
       ' get the dimension-based value
-        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.Unit, WeltaRia.Data.RoundingDirections.Closest, 0.01, WeltaRia.Data.RoundingDirections.Closest, 0.01, "Frame Width")
+        dblDimVal = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Unit, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
       Dim lookupReturn As WeltaRia.Data.PricingReturnCodes
 
       dblDimVal = Me.DataAccess.LookupPricingDim("Transom Rect. Wood - Tempring Triple H26-38", "0", dblDimVal, 0, lookupReturn, m_iPriceBookID)

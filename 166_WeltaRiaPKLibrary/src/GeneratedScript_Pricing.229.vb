@@ -19,10 +19,10 @@ Partial Public Class GeneratedScript_Pricing
             ' Both rounding settings round the glass width up to the next 0.01 before it is used
             ' as a lookup key. A width of 30.123 is looked up as 30.13, so a unit can land on the
             ' next width step of the table.
-            dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
+            dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
             ' The table is read from the price book in m_iPriceBookID. The same width can price
             ' differently when another price book is active.
-            dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 PVC WS Glass Option Prime LowE 610", "0", dGlassPriceModValue, 0.0, 0, Me.m_iPriceBookID)
+            dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 PVC WS Glass Option Prime LowE 610", "0", dGlassPriceModValue, 0.0F, 0, Me.m_iPriceBookID)
             ' BEFORE is taken after the lookup with no later adjustment, so for these assignments
             ' history shows the same value as before and after.
             dGlassPriceModValueBEFORE = dGlassPriceModValue
@@ -58,8 +58,8 @@ Partial Public Class GeneratedScript_Pricing
 		If winProps.DV3_FrameHeightValue <= 81.5 Then
 			Dim dGlassPriceModValueBEFORE As Single
 			Dim dGlassPriceModValue As Single
-			dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
-			dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 Glass Option LowEPlus 610", "0", dGlassPriceModValue, 0.0, 0, Me.m_iPriceBookID)
+			dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
+			dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 Glass Option LowEPlus 610", "0", dGlassPriceModValue, 0.0F, 0, Me.m_iPriceBookID)
 			dGlassPriceModValueBEFORE = dGlassPriceModValue
 			winPMC.SetPriceModValue("LowE-Plus Glass - Stock", dGlassPriceModValue)
 			' Each branch passes its own number to the history, so the entries show which height
@@ -71,8 +71,8 @@ Partial Public Class GeneratedScript_Pricing
 		If winProps.DV3_FrameHeightValue > 81.5 Then
 			Dim dGlassPriceModValueBEFORE As Single
 			Dim dGlassPriceModValue As Single
-			dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
-			dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 Glass Option LowEPlus 80", "0", dGlassPriceModValue, 0.0, 0, Me.m_iPriceBookID)
+			dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
+			dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 Glass Option LowEPlus 80", "0", dGlassPriceModValue, 0.0F, 0, Me.m_iPriceBookID)
 			dGlassPriceModValueBEFORE = dGlassPriceModValue
 			winPMC.SetPriceModValue("LowE-Plus Glass - Stock", dGlassPriceModValue)
 			AddPricingHistory("LowE-Plus Glass - Stock", dGlassPriceModValue, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 89462, dGlassPriceModValueBEFORE, False)
@@ -88,8 +88,8 @@ Partial Public Class GeneratedScript_Pricing
 		If winProps.DV3_FrameHeightValue <= 81.5 Then
 			Dim dGlassPriceModValueBEFORE As Single
 			Dim dGlassPriceModValue As Single
-			dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
-			dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 PVC WS Glass Option Stock LowEPlus 610", "0", dGlassPriceModValue, 0.0, 0, Me.m_iPriceBookID)
+			dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
+			dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 PVC WS Glass Option Stock LowEPlus 610", "0", dGlassPriceModValue, 0.0F, 0, Me.m_iPriceBookID)
 			dGlassPriceModValueBEFORE = dGlassPriceModValue
 			winPMC.SetPriceModValue("LowE-Plus Glass - Stock", dGlassPriceModValue)
 			AddPricingHistory("LowE-Plus Glass - Stock", dGlassPriceModValue, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 89696, dGlassPriceModValueBEFORE, False)
@@ -97,8 +97,8 @@ Partial Public Class GeneratedScript_Pricing
 		If winProps.DV3_FrameHeightValue > 81.5 Then
 			Dim dGlassPriceModValueBEFORE As Single
 			Dim dGlassPriceModValue As Single
-			dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
-			dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 PVC WS Glass Option NonStock LowEPlus 80", "0", dGlassPriceModValue, 0.0, 0, Me.m_iPriceBookID)
+			dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
+			dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 PVC WS Glass Option NonStock LowEPlus 80", "0", dGlassPriceModValue, 0.0F, 0, Me.m_iPriceBookID)
 			dGlassPriceModValueBEFORE = dGlassPriceModValue
 			winPMC.SetPriceModValue("LowE-Plus Glass - Stock", dGlassPriceModValue)
 			AddPricingHistory("LowE-Plus Glass - Stock", dGlassPriceModValue, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 89695, dGlassPriceModValueBEFORE, False)
@@ -129,8 +129,8 @@ Partial Public Class GeneratedScript_Pricing
 		If winProps.DV3_FrameHeightValue <= 81.5 Then
 			Dim dGlassPriceModValueBEFORE As Single
 			Dim dGlassPriceModValue As Single
-			dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
-			dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 Glass Option LowEPlus 610", "0", dGlassPriceModValue, 0.0, 0, Me.m_iPriceBookID)
+			dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
+			dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 Glass Option LowEPlus 610", "0", dGlassPriceModValue, 0.0F, 0, Me.m_iPriceBookID)
 			' The doubling happens before the BEFORE snapshot, so history records the doubled
 			' figure in both slots. A lookup result of 40.00 is stored and logged as 80.00. The
 			' Double product is narrowed back to Single on assignment.
@@ -142,8 +142,8 @@ Partial Public Class GeneratedScript_Pricing
 		If winProps.DV3_FrameHeightValue > 81.5 Then
 			Dim dGlassPriceModValueBEFORE As Single
 			Dim dGlassPriceModValue As Single
-			dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
-			dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 Glass Option LowEPlus 80", "0", dGlassPriceModValue, 0.0, 0, Me.m_iPriceBookID)
+			dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
+			dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 Glass Option LowEPlus 80", "0", dGlassPriceModValue, 0.0F, 0, Me.m_iPriceBookID)
 			dGlassPriceModValue = dGlassPriceModValue * 2.0
 			dGlassPriceModValueBEFORE = dGlassPriceModValue
 			winPMC.SetPriceModValue("LowE-Plus Glass - Non-Stock", dGlassPriceModValue)
@@ -158,8 +158,8 @@ Partial Public Class GeneratedScript_Pricing
 		If winProps.DV3_FrameHeightValue <= 81.5 Then
 			Dim dGlassPriceModValueBEFORE As Single
 			Dim dGlassPriceModValue As Single
-			dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
-			dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 PVC WS Glass Option NonStock LowEPlus 610", "0", dGlassPriceModValue, 0.0, 0, Me.m_iPriceBookID)
+			dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
+			dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 PVC WS Glass Option NonStock LowEPlus 610", "0", dGlassPriceModValue, 0.0F, 0, Me.m_iPriceBookID)
 			dGlassPriceModValueBEFORE = dGlassPriceModValue
 			winPMC.SetPriceModValue("LowE-Plus Glass - Non-Stock", dGlassPriceModValue)
 			AddPricingHistory("LowE-Plus Glass - Non-Stock", dGlassPriceModValue, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 89700, dGlassPriceModValueBEFORE, False)
@@ -167,8 +167,8 @@ Partial Public Class GeneratedScript_Pricing
 		If winProps.DV3_FrameHeightValue > 81.5 Then
 			Dim dGlassPriceModValueBEFORE As Single
 			Dim dGlassPriceModValue As Single
-			dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
-			dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 PVC WS Glass Option NonStock LowEPlus 80", "0", dGlassPriceModValue, 0.0, 0, Me.m_iPriceBookID)
+			dGlassPriceModValue = Me.CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Glass, RoundingDirections.UpToNearest, 0.01, RoundingDirections.UpToNearest, 0.01, "GlassWidthCalculated")
+			dGlassPriceModValue = Me.DataAccess.LookupPricingDim("2023 PVC WS Glass Option NonStock LowEPlus 80", "0", dGlassPriceModValue, 0.0F, 0, Me.m_iPriceBookID)
 			dGlassPriceModValueBEFORE = dGlassPriceModValue
 			winPMC.SetPriceModValue("LowE-Plus Glass - Non-Stock", dGlassPriceModValue)
 			AddPricingHistory("LowE-Plus Glass - Non-Stock", dGlassPriceModValue, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 89699, dGlassPriceModValueBEFORE, False)

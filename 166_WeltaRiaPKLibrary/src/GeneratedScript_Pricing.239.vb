@@ -418,7 +418,7 @@ Partial Public Class GeneratedScript_Pricing
             'Only if ODY Double Door Vinyl 7 Double Strike
             If (.DV3_FrameHeightValue <= 81.5) Then
                 f = CType(winPMC.ContainingUnit.Width, Single)
-                f = DataAccess.LookupPricingDim("2023 ODY Double Doors Base Price 7 610", "0", f, 0.0, eRC, m_iPriceBookID)
+                f = DataAccess.LookupPricingDim("2023 ODY Double Doors Base Price 7 610", "0", f, 0.0F, eRC, m_iPriceBookID)
                 winPriceMod = f
                 winPMC.SetPriceModValue("Base Price", f)
                 AddPricingHistory("Base Price", f, iUnit, , , , "=", 89418, f, False)
@@ -426,7 +426,7 @@ Partial Public Class GeneratedScript_Pricing
             'Only if 2023 ODY Double Door Vinyl 7 Sliding
             If (.DV3_FrameHeightValue > 81.5) Then
                 f = CType(winPMC.ContainingUnit.Width, Single)
-                f = DataAccess.LookupPricingDim("2023 ODY Double Doors Base Price 7 80", "0", f, 0.0, eRC, m_iPriceBookID)
+                f = DataAccess.LookupPricingDim("2023 ODY Double Doors Base Price 7 80", "0", f, 0.0F, eRC, m_iPriceBookID)
                 winPriceMod = f
                 winPMC.SetPriceModValue("Base Price", f)
                 AddPricingHistory("Base Price", f, iUnit, , , , "=", 89419, f, False)

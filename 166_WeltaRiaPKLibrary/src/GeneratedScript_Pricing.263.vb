@@ -48,7 +48,7 @@ Partial Public Class GeneratedScript_Pricing
                 ldUnitSizeMult = winPMC.ContainingUnit.Width()
                 ' m_iPriceBookID keeps the lookup inside the active price book. The table name
                 ' must match the price book entry for PVC on 3 sides.
-                ldPrice = Me.DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 3-4 to 2 PVC 3 Sides", "0", ldUnitSizeMult, 0.0, , m_iPriceBookID)
+                ldPrice = Me.DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 3-4 to 2 PVC 3 Sides", "0", ldUnitSizeMult, 0.0F, , m_iPriceBookID)
                 'original value stored before formulas
                 Dim val As Single = ldPrice
                 ' Every branch in both methods writes to the same mod name, "Interior Frame
@@ -64,7 +64,7 @@ Partial Public Class GeneratedScript_Pricing
                 ' match only one of them, so a single price is stored.
                 ldUnitSizeMult = winPMC.ContainingUnit.Width()
                 'Wood Inside TJ2-34 to TJ2-2 3 Sides
-                ldPrice = Me.DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 3-4 to 2 WOOD 3 Sides", "0", ldUnitSizeMult, 0.0, , m_iPriceBookID)
+                ldPrice = Me.DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 3-4 to 2 WOOD 3 Sides", "0", ldUnitSizeMult, 0.0F, , m_iPriceBookID)
                 'original value stored before formulas
                 Dim val As Single = ldPrice
                 ' val is copied before this call so the history keeps the looked-up price. No
@@ -86,7 +86,7 @@ Partial Public Class GeneratedScript_Pricing
             If winProps.QV18_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside" AndAlso Me.IsVisible(winProps.Q18_Frame_InteriorFrameMaterial) Then
                 ldUnitSizeMult = winPMC.ContainingUnit.Width()
                 ' Same lookup by width, with the PVC 4 sides table.
-                ldPrice = Me.DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 3-4 to 2 PVC 4 Sides", "0", ldUnitSizeMult, 0.0, , m_iPriceBookID)
+                ldPrice = Me.DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 3-4 to 2 PVC 4 Sides", "0", ldUnitSizeMult, 0.0F, , m_iPriceBookID)
                 'original value stored before formulas
                 Dim val As Single = ldPrice
                 ' The record numbers in the history calls differ for each branch (78065 to
@@ -99,7 +99,7 @@ Partial Public Class GeneratedScript_Pricing
             'Wood Inside TJ2-34 to TJ2-2 4 Sides
             If winProps.QV18_Frame_InteriorFrameMaterialAnswer = "Wood Inside" AndAlso Me.IsVisible(winProps.Q18_Frame_InteriorFrameMaterial) Then
                 ldUnitSizeMult = winPMC.ContainingUnit.Width()
-                ldPrice = Me.DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 3-4 to 2 WOOD 4 Sides", "0", ldUnitSizeMult, 0.0, , m_iPriceBookID)
+                ldPrice = Me.DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 3-4 to 2 WOOD 4 Sides", "0", ldUnitSizeMult, 0.0F, , m_iPriceBookID)
                 'original value stored before formulas
                 Dim val As Single = ldPrice
                 winPMC.SetPriceModValue("Interior Frame Extension", ldPrice)
@@ -143,7 +143,7 @@ Partial Public Class GeneratedScript_Pricing
             '2 to 12 3 Sides Pricing GSM TO CHD3/CSM TO CHD3
             ldUnitSizeMult = winPMC.ContainingUnit.Width()
             ' This uses the "2 to 12" 3 sides table, priced by width in the active price book.
-            ldPrice = Me.DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 2 to 12 3 Sides", "0", ldUnitSizeMult, 0.0, , m_iPriceBookID)
+            ldPrice = Me.DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 2 to 12 3 Sides", "0", ldUnitSizeMult, 0.0F, , m_iPriceBookID)
             'original value stored before formulas
             Dim val As Single = ldPrice
             winPMC.SetPriceModValue("Interior Frame Extension", ldPrice)
@@ -159,7 +159,7 @@ Partial Public Class GeneratedScript_Pricing
             '2 to 12 4 Sides Pricing GSM TO CHD3/CSM TO CHD3
             ldUnitSizeMult = winPMC.ContainingUnit.Width()
             ' The 4 sides counterpart of the "2 to 12" table.
-            ldPrice = Me.DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 2 to 12 4 Sides", "0", ldUnitSizeMult, 0.0, , m_iPriceBookID)
+            ldPrice = Me.DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 2 to 12 4 Sides", "0", ldUnitSizeMult, 0.0F, , m_iPriceBookID)
             'original value stored before formulas
             Dim val As Single = ldPrice
             winPMC.SetPriceModValue("Interior Frame Extension", ldPrice)

@@ -327,7 +327,7 @@ Partial Public Class GeneratedScript_Pricing
         Dim fTotalPrice As Single = 0.0
 
         'Pricing Lookup 78300: tbs
-        fTotalPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.eTotalOutsideDimension, WeltaRia.RoundingDirections.eNORMAL, 0.01, WeltaRia.RoundingDirections.eNORMAL, 0.01, "Frame Width")
+        fTotalPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.eTotalOutsideDimension, RoundingDirections.eNORMAL, 0.01, RoundingDirections.eNORMAL, 0.01, "Frame Width")
         ' This is the wood table, even though the answer tested is "PVC Capped Inside".
         fTotalPrice = DataAccess.LookupPricingDim("Transom Rect Interior Capping Wood", "0", fTotalPrice, 0, Nothing, m_iPriceBookID)
         ' Declared inside this block, so it is separate from the variable of the same name in
@@ -344,7 +344,7 @@ Partial Public Class GeneratedScript_Pricing
         Dim fTotalPrice As Single = 0.0
 
         'Pricing Lookup 78301: tbs
-        fTotalPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.eTotalOutsideDimension, WeltaRia.RoundingDirections.eNORMAL, 0.01, WeltaRia.RoundingDirections.eNORMAL, 0.01, "Frame Width")
+        fTotalPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.eTotalOutsideDimension, RoundingDirections.eNORMAL, 0.01, RoundingDirections.eNORMAL, 0.01, "Frame Width")
         ' PVC exterior uses the PVC capping table; aluminum uses its own table in 78302.
         fTotalPrice = DataAccess.LookupPricingDim("Transom Rect Exterior Capping PVC", "0", fTotalPrice, 0, Nothing, m_iPriceBookID)
         Dim fOldPriceValue As Single = fTotalPrice
@@ -359,7 +359,7 @@ Partial Public Class GeneratedScript_Pricing
         Dim fTotalPrice As Single = 0.0
 
         'Pricing Lookup 78302: tbs
-        fTotalPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.eTotalOutsideDimension, WeltaRia.RoundingDirections.eNORMAL, 0.01, WeltaRia.RoundingDirections.eNORMAL, 0.01, "Frame Width")
+        fTotalPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.eTotalOutsideDimension, RoundingDirections.eNORMAL, 0.01, RoundingDirections.eNORMAL, 0.01, "Frame Width")
         fTotalPrice = DataAccess.LookupPricingDim("Transom Rect Exterior Capping Aluminum", "0", fTotalPrice, 0, Nothing, m_iPriceBookID)
         Dim fOldPriceValue As Single = fTotalPrice
         winPMC.SetPriceModValue("Exterior Capping", fTotalPrice)

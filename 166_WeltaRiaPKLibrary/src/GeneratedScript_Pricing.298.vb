@@ -44,7 +44,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteHeight61199 Then
             ' Frame width is taken over both dimension sets and rounded to the nearest 0.01 in
             ' each rounding step. For example, 35.456 becomes 35.46.
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             ' The table name picks the height range: no suffix for 6 to 11.99, then H12, H20 and
             ' H28 for the next three ranges. The rounded frame width is the lookup key.
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Bronze Grey Wood", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
@@ -62,7 +62,7 @@ Partial Public Class GeneratedScript_Pricing
         End If
         ' When both this range and the previous one hold, this lookup replaces the earlier price.
         If winProps.CF_isTopliteHeight121999 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Bronze Grey Wood H12", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
             walnutSDL_TopliteHeight_PreviousValue = walnutSDL_TopliteHeight
             winPMC.SetPriceModValue("Bronze Glass", walnutSDL_TopliteHeight)
@@ -73,7 +73,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight202799 = False
         End If
         If winProps.CF_isTopliteHeight202799 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Bronze Grey Wood H20", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
             walnutSDL_TopliteHeight_PreviousValue = walnutSDL_TopliteHeight
             winPMC.SetPriceModValue("Bronze Glass", walnutSDL_TopliteHeight)
@@ -85,7 +85,7 @@ Partial Public Class GeneratedScript_Pricing
         End If
         ' This is the last range check, so its price wins over any earlier match.
         If winProps.CF_isTopliteHeight2836 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Bronze Grey Wood H28", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
             walnutSDL_TopliteHeight_PreviousValue = walnutSDL_TopliteHeight
             winPMC.SetPriceModValue("Bronze Glass", walnutSDL_TopliteHeight)
@@ -115,7 +115,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight61199 = False
         End If
         If winProps.CF_isTopliteHeight61199 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             ' LowE tables follow the same suffix scheme: none for 6 to 11.99, then H12, H20 and
             ' H28.
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Wood LowE", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
@@ -128,7 +128,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight121999 = False
         End If
         If winProps.CF_isTopliteHeight121999 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Wood LowE H12", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
             walnutSDL_TopliteHeight_PreviousValue = walnutSDL_TopliteHeight
             winPMC.SetPriceModValue("Low E Argon Glass", walnutSDL_TopliteHeight)
@@ -139,7 +139,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight202799 = False
         End If
         If winProps.CF_isTopliteHeight202799 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Wood LowE H20", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
             walnutSDL_TopliteHeight_PreviousValue = walnutSDL_TopliteHeight
             winPMC.SetPriceModValue("Low E Argon Glass", walnutSDL_TopliteHeight)
@@ -150,7 +150,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight2836 = False
         End If
         If winProps.CF_isTopliteHeight2836 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Wood LowE H28", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
             walnutSDL_TopliteHeight_PreviousValue = walnutSDL_TopliteHeight
             winPMC.SetPriceModValue("Low E Argon Glass", walnutSDL_TopliteHeight)
@@ -178,7 +178,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight61199 = False
         End If
         If winProps.CF_isTopliteHeight61199 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             ' The Glue Chip tables are used only by this method, so edits here affect only this
             ' option.
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Glue Chip Wood", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
@@ -191,7 +191,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight121999 = False
         End If
         If winProps.CF_isTopliteHeight121999 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Glue Chip Wood H12", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
             walnutSDL_TopliteHeight_PreviousValue = walnutSDL_TopliteHeight
             winPMC.SetPriceModValue("Glue Chip Glass", walnutSDL_TopliteHeight)
@@ -202,7 +202,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight202799 = False
         End If
         If winProps.CF_isTopliteHeight202799 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Glue Chip Wood H20", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
             walnutSDL_TopliteHeight_PreviousValue = walnutSDL_TopliteHeight
             winPMC.SetPriceModValue("Glue Chip Glass", walnutSDL_TopliteHeight)
@@ -213,7 +213,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight2836 = False
         End If
         If winProps.CF_isTopliteHeight2836 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Glue Chip Wood H28", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
             walnutSDL_TopliteHeight_PreviousValue = walnutSDL_TopliteHeight
             winPMC.SetPriceModValue("Glue Chip Glass", walnutSDL_TopliteHeight)
@@ -241,7 +241,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight61199 = False
         End If
         If winProps.CF_isTopliteHeight61199 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             ' This table is shared with Bronze Glass at the same height range, so editing it
             ' changes both prices together.
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Bronze Grey Wood", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
@@ -254,7 +254,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight121999 = False
         End If
         If winProps.CF_isTopliteHeight121999 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Bronze Grey Wood H12", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
             walnutSDL_TopliteHeight_PreviousValue = walnutSDL_TopliteHeight
             winPMC.SetPriceModValue("Grey Glass", walnutSDL_TopliteHeight)
@@ -265,7 +265,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight202799 = False
         End If
         If winProps.CF_isTopliteHeight202799 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Bronze Grey Wood H20", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
             walnutSDL_TopliteHeight_PreviousValue = walnutSDL_TopliteHeight
             winPMC.SetPriceModValue("Grey Glass", walnutSDL_TopliteHeight)
@@ -276,7 +276,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight2836 = False
         End If
         If winProps.CF_isTopliteHeight2836 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Bronze Grey Wood H28", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
             walnutSDL_TopliteHeight_PreviousValue = walnutSDL_TopliteHeight
             winPMC.SetPriceModValue("Grey Glass", walnutSDL_TopliteHeight)
@@ -304,7 +304,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight61199 = False
         End If
         If winProps.CF_isTopliteHeight61199 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             ' The Pinhead tables are used only by this method, so edits here affect only this
             ' option.
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Pinhead Wood", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
@@ -317,7 +317,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight121999 = False
         End If
         If winProps.CF_isTopliteHeight121999 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Pinhead Wood H12", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
             walnutSDL_TopliteHeight_PreviousValue = walnutSDL_TopliteHeight
             winPMC.SetPriceModValue("Pinhead Glass", walnutSDL_TopliteHeight)
@@ -328,7 +328,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight202799 = False
         End If
         If winProps.CF_isTopliteHeight202799 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Pinhead Wood H20", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
             walnutSDL_TopliteHeight_PreviousValue = walnutSDL_TopliteHeight
             winPMC.SetPriceModValue("Pinhead Glass", walnutSDL_TopliteHeight)
@@ -339,7 +339,7 @@ Partial Public Class GeneratedScript_Pricing
             winProps.CFNotSet_isTopliteHeight2836 = False
         End If
         If winProps.CF_isTopliteHeight2836 Then
-            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.Both, WeltaRia.RoundingDirections.Nearest, 0.01, WeltaRia.RoundingDirections.Nearest, 0.01, "Frame Width")
+            walnutSDL_TopliteHeight = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Both, RoundingDirections.Nearest, 0.01, RoundingDirections.Nearest, 0.01, "Frame Width")
             walnutSDL_TopliteHeight = DataAccess.LookupPricingDim("Transom Rect Pinhead Wood H28", "0", walnutSDL_TopliteHeight, 0.0F, 0, m_iPriceBookID)
             walnutSDL_TopliteHeight_PreviousValue = walnutSDL_TopliteHeight
             winPMC.SetPriceModValue("Pinhead Glass", walnutSDL_TopliteHeight)

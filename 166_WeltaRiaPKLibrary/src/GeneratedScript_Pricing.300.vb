@@ -261,7 +261,7 @@ Partial Public Class GeneratedScript_Pricing
             ' Frame width is taken from the nominal-or-pricing dimension set. Both rounding
             ' settings ask for the closest 0.01, so a width of 35.456 would come out as 35.46
             ' before the lookup.
-            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
+            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
             ' The table name, key "0" and rounded width select one price-book row for this price
             ' book. Renaming the table in the price book breaks this string silently.
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Interior Capping 9", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
@@ -318,7 +318,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim sglTempVar As Single
             Dim sglPrevValue As Single
 
-            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
+            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
             ' Uses the 10-13 capping table instead of the 9 table. The rounded frame width is
             ' computed the same way as in the first jamb block.
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Interior Capping 10-13", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
@@ -398,7 +398,7 @@ Partial Public Class GeneratedScript_Pricing
 
             ' The frame width is rounded to the closest 0.01 before being used as the table key,
             ' e.g. 47.994 becomes 47.99.
-            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
+            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
             ' Bronze and Grey share the "Transom Rect Bronze Grey" tables, so a price change in
             ' these tables affects both glass types.
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Bronze Grey", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
@@ -442,7 +442,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim sglTempVar As Single
             Dim sglPrevValue As Single
 
-            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
+            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
             ' H12 table for the 13 to 19.99 band. The same table is used for Grey in R77455.
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Bronze Grey H12", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
@@ -482,7 +482,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim sglTempVar As Single
             Dim sglPrevValue As Single
 
-            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
+            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
             ' H20 table for the 20 to 27.99 band.
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Bronze Grey H20", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
@@ -522,7 +522,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim sglTempVar As Single
             Dim sglPrevValue As Single
 
-            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
+            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
             ' H28 table for the 28 to 36 band.
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Bronze Grey H28", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
@@ -590,7 +590,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim sglTempVar As Single
             Dim sglPrevValue As Single
 
-            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
+            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
             ' Low E/Argon has its own "Transom Rect LowE" tables, unlike Bronze and Grey, which
             ' share theirs.
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect LowE", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
@@ -631,7 +631,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim sglTempVar As Single
             Dim sglPrevValue As Single
 
-            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
+            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
             ' H12 LowE table for the 13 to 19.99 band.
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect LowE H12", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
@@ -671,7 +671,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim sglTempVar As Single
             Dim sglPrevValue As Single
 
-            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
+            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
             ' H20 LowE table for the 20 to 27.99 band.
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect LowE H20", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
@@ -711,7 +711,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim sglTempVar As Single
             Dim sglPrevValue As Single
 
-            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
+            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
             ' H28 LowE table for the 28 to 36 band.
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect LowE H28", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
@@ -779,7 +779,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim sglTempVar As Single
             Dim sglPrevValue As Single
 
-            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
+            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
             ' Same table as Bronze for this band. Only the price-mod name and the history rule
             ' differ.
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Bronze Grey", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
@@ -819,7 +819,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim sglTempVar As Single
             Dim sglPrevValue As Single
 
-            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
+            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
             ' H12 Bronze/Grey table for the 13 to 19.99 band.
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Bronze Grey H12", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
@@ -858,7 +858,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim sglTempVar As Single
             Dim sglPrevValue As Single
 
-            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
+            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
             ' H20 Bronze/Grey table for the 20 to 27.99 band.
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Bronze Grey H20", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
@@ -897,7 +897,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim sglTempVar As Single
             Dim sglPrevValue As Single
 
-            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.Data.DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
+            sglTempVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.NominalOrPricing, RoundingDirections.Closest, 0.01, RoundingDirections.Closest, 0.01, "Frame Width")
             ' H28 Bronze/Grey table for the 28 to 36 band.
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Bronze Grey H28", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar

@@ -39,7 +39,7 @@ Private Sub GeneratePriceMods_PB9_R77456(ByVal wsProps As WindowSetInfo_PB9, ByV
 	If (winProps.CF_isTopliteHeight101299) Then
 		 ' Frame width is rounded to the nearest 0.01 before the lookup. For example, 35.678
 		 ' becomes 35.68.
-		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.IndependentlyDimensioned, WeltaRia.RoundingDirections.ddNearest, 0.01, WeltaRia.RoundingDirections.ddNearest, 0.01, "Frame Width")
+		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.IndependentlyDimensioned, RoundingDirections.ddNearest, 0.01, RoundingDirections.ddNearest, 0.01, "Frame Width")
 		 ' The rounded width is the only varying key. Each height range reads its own table, and
 		 ' this one is the unsuffixed table for 10 to 12.99.
 		 dTime = CType(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Glue Chip", "0", dTime, 0.0F, 0, m_iPriceBookID)
@@ -54,7 +54,7 @@ Private Sub GeneratePriceMods_PB9_R77456(ByVal wsProps As WindowSetInfo_PB9, ByV
 		winProps.CFNotSet_isTopliteHeight131999 = False
 	End If
 	If (winProps.CF_isTopliteHeight131999) Then
-		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.IndependentlyDimensioned, WeltaRia.RoundingDirections.ddNearest, 0.01, WeltaRia.RoundingDirections.ddNearest, 0.01, "Frame Width")
+		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.IndependentlyDimensioned, RoundingDirections.ddNearest, 0.01, RoundingDirections.ddNearest, 0.01, "Frame Width")
 		 ' The H12 table serves toplite heights 13 to 19.99.
 		 dTime = CType(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Glue Chip H12", "0", dTime, 0.0F, 0, m_iPriceBookID)
 		' Always seed a new amount
@@ -68,7 +68,7 @@ Private Sub GeneratePriceMods_PB9_R77456(ByVal wsProps As WindowSetInfo_PB9, ByV
 		winProps.CFNotSet_isTopliteHeight202799 = False
 	End If
 	If (winProps.CF_isTopliteHeight202799) Then
-		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.IndependentlyDimensioned, WeltaRia.RoundingDirections.ddNearest, 0.01, WeltaRia.RoundingDirections.ddNearest, 0.01, "Frame Width")
+		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.IndependentlyDimensioned, RoundingDirections.ddNearest, 0.01, RoundingDirections.ddNearest, 0.01, "Frame Width")
 		 ' The H20 table serves toplite heights 20 to 27.99.
 		 dTime = CType(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Glue Chip H20", "0", dTime, 0.0F, 0, m_iPriceBookID)
 		' Always seed a new amount
@@ -82,7 +82,7 @@ Private Sub GeneratePriceMods_PB9_R77456(ByVal wsProps As WindowSetInfo_PB9, ByV
 		winProps.CFNotSet_isTopliteHeight2836 = False
 	End If
 	If (winProps.CF_isTopliteHeight2836) Then
-		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.IndependentlyDimensioned, WeltaRia.RoundingDirections.ddNearest, 0.01, WeltaRia.RoundingDirections.ddNearest, 0.01, "Frame Width")
+		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.IndependentlyDimensioned, RoundingDirections.ddNearest, 0.01, RoundingDirections.ddNearest, 0.01, "Frame Width")
 		 ' The H28 table serves toplite heights 28 to 36. The upper bound 36 is included here,
 		 ' unlike the .99 limits of the other ranges.
 		 dTime = CType(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Glue Chip H28", "0", dTime, 0.0F, 0, m_iPriceBookID)
@@ -121,7 +121,7 @@ Private Sub GeneratePriceMods_PB9_R77457(ByVal wsProps As WindowSetInfo_PB9, ByV
 	End If
 	If (winProps.CF_isTopliteHeight101299) Then
 		 ' Width rounded to 0.01, as for the other options.
-		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.IndependentlyDimensioned, WeltaRia.RoundingDirections.ddNearest, 0.01, WeltaRia.RoundingDirections.ddNearest, 0.01, "Frame Width")
+		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.IndependentlyDimensioned, RoundingDirections.ddNearest, 0.01, RoundingDirections.ddNearest, 0.01, "Frame Width")
 		 ' Each range has its own Pinhead table, selected by the H suffix.
 		 dTime = CType(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Pinhead", "0", dTime, 0.0F, 0, m_iPriceBookID)
 		' Always seed a new amount
@@ -135,7 +135,7 @@ Private Sub GeneratePriceMods_PB9_R77457(ByVal wsProps As WindowSetInfo_PB9, ByV
 		winProps.CFNotSet_isTopliteHeight131999 = False
 	End If
 	If (winProps.CF_isTopliteHeight131999) Then
-		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.IndependentlyDimensioned, WeltaRia.RoundingDirections.ddNearest, 0.01, WeltaRia.RoundingDirections.ddNearest, 0.01, "Frame Width")
+		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.IndependentlyDimensioned, RoundingDirections.ddNearest, 0.01, RoundingDirections.ddNearest, 0.01, "Frame Width")
 		 dTime = CType(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Pinhead H12", "0", dTime, 0.0F, 0, m_iPriceBookID)
 		' Always seed a new amount
 		dCondTime = dTime
@@ -148,7 +148,7 @@ Private Sub GeneratePriceMods_PB9_R77457(ByVal wsProps As WindowSetInfo_PB9, ByV
 		winProps.CFNotSet_isTopliteHeight202799 = False
 	End If
 	If (winProps.CF_isTopliteHeight202799) Then
-		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.IndependentlyDimensioned, WeltaRia.RoundingDirections.ddNearest, 0.01, WeltaRia.RoundingDirections.ddNearest, 0.01, "Frame Width")
+		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.IndependentlyDimensioned, RoundingDirections.ddNearest, 0.01, RoundingDirections.ddNearest, 0.01, "Frame Width")
 		 dTime = CType(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Pinhead H20", "0", dTime, 0.0F, 0, m_iPriceBookID)
 		' Always seed a new amount
 		dCondTime = dTime
@@ -161,7 +161,7 @@ Private Sub GeneratePriceMods_PB9_R77457(ByVal wsProps As WindowSetInfo_PB9, ByV
 		winProps.CFNotSet_isTopliteHeight2836 = False
 	End If
 	If (winProps.CF_isTopliteHeight2836) Then
-		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.IndependentlyDimensioned, WeltaRia.RoundingDirections.ddNearest, 0.01, WeltaRia.RoundingDirections.ddNearest, 0.01, "Frame Width")
+		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.IndependentlyDimensioned, RoundingDirections.ddNearest, 0.01, RoundingDirections.ddNearest, 0.01, "Frame Width")
 		 dTime = CType(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Pinhead H28", "0", dTime, 0.0F, 0, m_iPriceBookID)
 		' Always seed a new amount
 		dCondTime = dTime
@@ -195,7 +195,7 @@ Private Sub GeneratePriceMods_PB9_R77458(ByVal wsProps As WindowSetInfo_PB9, ByV
 	End If
 	If (winProps.CF_isTopliteHeight101299) Then
 		 ' Width rounded to 0.01 before the lookup.
-		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.IndependentlyDimensioned, WeltaRia.RoundingDirections.ddNearest, 0.01, WeltaRia.RoundingDirections.ddNearest, 0.01, "Frame Width")
+		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.IndependentlyDimensioned, RoundingDirections.ddNearest, 0.01, RoundingDirections.ddNearest, 0.01, "Frame Width")
 		 ' The unsuffixed Sandblast table serves heights 10 to 12.99. The H12, H20 and H28 tables
 		 ' below serve the higher ranges.
 		 dTime = CType(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Sandblast", "0", dTime, 0.0F, 0, m_iPriceBookID)
@@ -210,7 +210,7 @@ Private Sub GeneratePriceMods_PB9_R77458(ByVal wsProps As WindowSetInfo_PB9, ByV
 		winProps.CFNotSet_isTopliteHeight131999 = False
 	End If
 	If (winProps.CF_isTopliteHeight131999) Then
-		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.IndependentlyDimensioned, WeltaRia.RoundingDirections.ddNearest, 0.01, WeltaRia.RoundingDirections.ddNearest, 0.01, "Frame Width")
+		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.IndependentlyDimensioned, RoundingDirections.ddNearest, 0.01, RoundingDirections.ddNearest, 0.01, "Frame Width")
 		 dTime = CType(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Sandblast H12", "0", dTime, 0.0F, 0, m_iPriceBookID)
 		' Always seed a new amount
 		dCondTime = dTime
@@ -223,7 +223,7 @@ Private Sub GeneratePriceMods_PB9_R77458(ByVal wsProps As WindowSetInfo_PB9, ByV
 		winProps.CFNotSet_isTopliteHeight202799 = False
 	End If
 	If (winProps.CF_isTopliteHeight202799) Then
-		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.IndependentlyDimensioned, WeltaRia.RoundingDirections.ddNearest, 0.01, WeltaRia.RoundingDirections.ddNearest, 0.01, "Frame Width")
+		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.IndependentlyDimensioned, RoundingDirections.ddNearest, 0.01, RoundingDirections.ddNearest, 0.01, "Frame Width")
 		 dTime = CType(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Sandblast H20", "0", dTime, 0.0F, 0, m_iPriceBookID)
 		' Always seed a new amount
 		dCondTime = dTime
@@ -236,7 +236,7 @@ Private Sub GeneratePriceMods_PB9_R77458(ByVal wsProps As WindowSetInfo_PB9, ByV
 		winProps.CFNotSet_isTopliteHeight2836 = False
 	End If
 	If (winProps.CF_isTopliteHeight2836) Then
-		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.IndependentlyDimensioned, WeltaRia.RoundingDirections.ddNearest, 0.01, WeltaRia.RoundingDirections.ddNearest, 0.01, "Frame Width")
+		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.IndependentlyDimensioned, RoundingDirections.ddNearest, 0.01, RoundingDirections.ddNearest, 0.01, "Frame Width")
 		 dTime = CType(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Sandblast H28", "0", dTime, 0.0F, 0, m_iPriceBookID)
 		' Always seed a new amount
 		dCondTime = dTime
@@ -271,7 +271,7 @@ Private Sub GeneratePriceMods_PB9_R77459(ByVal wsProps As WindowSetInfo_PB9, ByV
 	End If
 	If (winProps.CF_isTopliteHeight101299) Then
 		 ' Width rounded to 0.01 before the lookup.
-		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.IndependentlyDimensioned, WeltaRia.RoundingDirections.ddNearest, 0.01, WeltaRia.RoundingDirections.ddNearest, 0.01, "Frame Width")
+		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.IndependentlyDimensioned, RoundingDirections.ddNearest, 0.01, RoundingDirections.ddNearest, 0.01, "Frame Width")
 		 ' The unsuffixed table serves heights 10 to 12.99. The H12, H20 and H28 tables below
 		 ' serve the higher ranges.
 		 dTime = CType(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Triple LowE", "0", dTime, 0.0F, 0, m_iPriceBookID)
@@ -286,7 +286,7 @@ Private Sub GeneratePriceMods_PB9_R77459(ByVal wsProps As WindowSetInfo_PB9, ByV
 		winProps.CFNotSet_isTopliteHeight131999 = False
 	End If
 	If (winProps.CF_isTopliteHeight131999) Then
-		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.IndependentlyDimensioned, WeltaRia.RoundingDirections.ddNearest, 0.01, WeltaRia.RoundingDirections.ddNearest, 0.01, "Frame Width")
+		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.IndependentlyDimensioned, RoundingDirections.ddNearest, 0.01, RoundingDirections.ddNearest, 0.01, "Frame Width")
 		 dTime = CType(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Triple LowE H12", "0", dTime, 0.0F, 0, m_iPriceBookID)
 		' Always seed a new amount
 		dCondTime = dTime
@@ -299,7 +299,7 @@ Private Sub GeneratePriceMods_PB9_R77459(ByVal wsProps As WindowSetInfo_PB9, ByV
 		winProps.CFNotSet_isTopliteHeight202799 = False
 	End If
 	If (winProps.CF_isTopliteHeight202799) Then
-		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.IndependentlyDimensioned, WeltaRia.RoundingDirections.ddNearest, 0.01, WeltaRia.RoundingDirections.ddNearest, 0.01, "Frame Width")
+		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.IndependentlyDimensioned, RoundingDirections.ddNearest, 0.01, RoundingDirections.ddNearest, 0.01, "Frame Width")
 		 dTime = CType(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Triple LowE H20", "0", dTime, 0.0F, 0, m_iPriceBookID)
 		' Always seed a new amount
 		dCondTime = dTime
@@ -312,7 +312,7 @@ Private Sub GeneratePriceMods_PB9_R77459(ByVal wsProps As WindowSetInfo_PB9, ByV
 		winProps.CFNotSet_isTopliteHeight2836 = False
 	End If
 	If (winProps.CF_isTopliteHeight2836) Then
-		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, WeltaRia.DimensionSets.IndependentlyDimensioned, WeltaRia.RoundingDirections.ddNearest, 0.01, WeltaRia.RoundingDirections.ddNearest, 0.01, "Frame Width")
+		 dTime = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.IndependentlyDimensioned, RoundingDirections.ddNearest, 0.01, RoundingDirections.ddNearest, 0.01, "Frame Width")
 		 dTime = CType(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Triple LowE H28", "0", dTime, 0.0F, 0, m_iPriceBookID)
 		' Always seed a new amount
 		dCondTime = dTime

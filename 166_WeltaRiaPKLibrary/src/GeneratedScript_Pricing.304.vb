@@ -1,7 +1,7 @@
 Partial Public Class GeneratedScript_Pricing
   Inherits NonCS_Pricing
 
-  Partial Private Class WindowInfo_PB1
+  Partial Friend Class WindowInfo_PB1
 
     ''' <summary>
     ''' This is the window whose data the class collects. InitOtherFields reads every product

@@ -1,7 +1,7 @@
 Partial Public Class GeneratedScript_Pricing
     Inherits NonCS_Pricing
 
-    Partial Private Class WindowInfo_PB1
+    Partial Friend Class WindowInfo_PB1
 
         ''' <summary>
         ''' Fills the Door Panel question fields for this window and falls back to the parent window

@@ -1,7 +1,7 @@
 Partial Public Class GeneratedScript_Pricing
     Inherits NonCS_Pricing
 
-    Partial Private Class WindowInfo_PB1
+    Partial Friend Class WindowInfo_PB1
 
         ''' <summary>
         ''' Fills the Unit Type fields in three passes: the item's own group, then the parent for

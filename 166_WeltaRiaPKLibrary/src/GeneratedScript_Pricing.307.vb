@@ -3,7 +3,7 @@ Imports WeltaRia
 Partial Public Class GeneratedScript_Pricing
     Inherits NonCS_Pricing
 
-    Partial Private Class WindowInfo_PB1
+    Partial Friend Class WindowInfo_PB1
         ''' <summary>
         ''' Reads the "Screen Option" answer. The parent window is consulted only when this window
         ''' has no "Screen" group or that group lacks the question, so an answer on this unit always
@@ -372,7 +372,7 @@ Partial Public Class GeneratedScript_Pricing
     ''' <summary>
     ''' Holds the product type of one unit set. It keeps the enum value 0 when no set is given.
     ''' </summary>
-    Private Class WindowSetInfo_PB1
+    Friend Class WindowSetInfo_PB1
         Public windowSet As AWindowset
         Public iWSPType As ProductTypes = CType(0, ProductTypes)
 
@@ -444,7 +444,7 @@ Partial Public Class GeneratedScript_Pricing
 
     End Class
 
-    Partial Private Class WindowInfo_PB4
+    Partial Friend Class WindowInfo_PB4
         ''' <summary>
         ''' Collects, for one unit, the series, shape, product types, grille pattern, glass list,
         ''' question answers and dimensions that pricing reads.

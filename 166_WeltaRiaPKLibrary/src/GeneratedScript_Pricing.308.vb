@@ -8,7 +8,7 @@ Imports WeltaRia.PKLibrary.Interface
 Partial Public Class GeneratedScript_Pricing
     Inherits NonCS_Pricing
 
-    Partial Private Class WindowInfo_PB4
+    Partial Friend Class WindowInfo_PB4
 
         ''' <summary>
         ''' Resolves the Glass questions in three steps: the unit's own group, then the parent
@@ -454,7 +454,7 @@ Partial Public Class GeneratedScript_Pricing
     ''' <summary>
     ''' Snapshot of the paint and spacer answers for one grille application.
     ''' </summary>
-    Private Class GrilleAppInfo_PB4
+    Friend Class GrilleAppInfo_PB4
 
         Public ga As WeltaRia.AGrilleApp
         Public iGAI As Integer
@@ -509,7 +509,7 @@ Partial Public Class GeneratedScript_Pricing
     ''' <summary>
     ''' Holds the series of one window set.
     ''' </summary>
-    Private Class WindowSetInfo_PB4
+    Friend Class WindowSetInfo_PB4
 
         Public windowSet As WeltaRia.AWindowset
         Public iWSSeries As Integer

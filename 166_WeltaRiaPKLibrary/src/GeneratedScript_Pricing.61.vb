@@ -31,7 +31,7 @@ Partial Public Class GeneratedScript_Pricing
                 dWidth = winPMC.ContainingUnit.Width
                 ' Only the width and the price book vary this lookup. The other key arguments are
                 ' fixed at "0" and 0.0, so height has no effect on the result.
-                FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 8 1-2 or 9 1-2 PVC 3 Sides", "0", dWidth, 0.0, iRetCode, m_iPriceBookID)
+                FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 8 1-2 or 9 1-2 PVC 3 Sides", "0", dWidth, 0.0F, iRetCode, m_iPriceBookID)
                 ' ExtValue is a copy of FieldPrice, so the history entry records the same amount
                 ' in both fields.
                 ExtValue = FieldPrice
@@ -53,7 +53,7 @@ Partial Public Class GeneratedScript_Pricing
                 iRetCode = 0
                 Dim dWidth As Double
                 dWidth = winPMC.ContainingUnit.Width
-                FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 8 1-2 or 9 1-2 Wood 3 Sides", "0", dWidth, 0.0, iRetCode, m_iPriceBookID)
+                FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 8 1-2 or 9 1-2 Wood 3 Sides", "0", dWidth, 0.0F, iRetCode, m_iPriceBookID)
                 ExtValue = FieldPrice
                 winPMC.SetPriceModValue("Interior Frame Extension", FieldPrice)
                 AddPricingHistory("Interior Frame Extension", FieldPrice, iUnit, -1.0!, WeltaRia.Data.ModelTypeConstants.ModelTypeGeneric, -1.0!, "=", 59739, ExtValue)
@@ -69,7 +69,7 @@ Partial Public Class GeneratedScript_Pricing
                 iRetCode = 0
                 Dim dWidth As Double
                 dWidth = winPMC.ContainingUnit.Width
-                FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 8 1-2 or 9 1-2 PVC 4 Sides", "0", dWidth, 0.0, iRetCode, m_iPriceBookID)
+                FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 8 1-2 or 9 1-2 PVC 4 Sides", "0", dWidth, 0.0F, iRetCode, m_iPriceBookID)
                 ExtValue = FieldPrice
                 winPMC.SetPriceModValue("Interior Frame Extension", FieldPrice)
                 AddPricingHistory("Interior Frame Extension", FieldPrice, iUnit, -1.0!, WeltaRia.Data.ModelTypeConstants.ModelTypeGeneric, -1.0!, "=", 59738, ExtValue)
@@ -85,7 +85,7 @@ Partial Public Class GeneratedScript_Pricing
                 iRetCode = 0
                 Dim dWidth As Double
                 dWidth = winPMC.ContainingUnit.Width
-                FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 8 1-2 or 9 1-2 Wood 4 Sides", "0", dWidth, 0.0, iRetCode, m_iPriceBookID)
+                FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 8 1-2 or 9 1-2 Wood 4 Sides", "0", dWidth, 0.0F, iRetCode, m_iPriceBookID)
                 ExtValue = FieldPrice
                 winPMC.SetPriceModValue("Interior Frame Extension", FieldPrice)
                 AddPricingHistory("Interior Frame Extension", FieldPrice, iUnit, -1.0!, WeltaRia.Data.ModelTypeConstants.ModelTypeGeneric, -1.0!, "=", 59737, ExtValue)
@@ -110,7 +110,7 @@ Partial Public Class GeneratedScript_Pricing
                 iRetCode = 0
                 Dim dWidth As Double
                 dWidth = winPMC.ContainingUnit.Width
-                FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 3-4 to 2 PVC 3 Sides", "0", dWidth, 0.0, iRetCode, m_iPriceBookID)
+                FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 3-4 to 2 PVC 3 Sides", "0", dWidth, 0.0F, iRetCode, m_iPriceBookID)
                 ExtValue = FieldPrice
                 winPMC.SetPriceModValue("Interior Frame Extension", FieldPrice)
                 AddPricingHistory("Interior Frame Extension", FieldPrice, iUnit, -1.0!, WeltaRia.Data.ModelTypeConstants.ModelTypeGeneric, -1.0!, "=", 59745, ExtValue)
@@ -126,7 +126,7 @@ Partial Public Class GeneratedScript_Pricing
                 iRetCode = 0
                 Dim dWidth As Double
                 dWidth = winPMC.ContainingUnit.Width
-                FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 3-4 to 2 WOOD 3 Sides", "0", dWidth, 0.0, iRetCode, m_iPriceBookID)
+                FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 3-4 to 2 WOOD 3 Sides", "0", dWidth, 0.0F, iRetCode, m_iPriceBookID)
                 ExtValue = FieldPrice
                 winPMC.SetPriceModValue("Interior Frame Extension", FieldPrice)
                 AddPricingHistory("Interior Frame Extension", FieldPrice, iUnit, -1.0!, WeltaRia.Data.ModelTypeConstants.ModelTypeGeneric, -1.0!, "=", 59744, ExtValue)
@@ -142,7 +142,7 @@ Partial Public Class GeneratedScript_Pricing
                 iRetCode = 0
                 Dim dWidth As Double
                 dWidth = winPMC.ContainingUnit.Width
-                FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 3-4 to 2 PVC 4 Sides", "0", dWidth, 0.0, iRetCode, m_iPriceBookID)
+                FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 3-4 to 2 PVC 4 Sides", "0", dWidth, 0.0F, iRetCode, m_iPriceBookID)
                 ExtValue = FieldPrice
                 winPMC.SetPriceModValue("Interior Frame Extension", FieldPrice)
                 AddPricingHistory("Interior Frame Extension", FieldPrice, iUnit, -1.0!, WeltaRia.Data.ModelTypeConstants.ModelTypeGeneric, -1.0!, "=", 59743, ExtValue)
@@ -158,7 +158,7 @@ Partial Public Class GeneratedScript_Pricing
                 iRetCode = 0
                 Dim dWidth As Double
                 dWidth = winPMC.ContainingUnit.Width
-                FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 3-4 to 2 WOOD 4 Sides", "0", dWidth, 0.0, iRetCode, m_iPriceBookID)
+                FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 3-4 to 2 WOOD 4 Sides", "0", dWidth, 0.0F, iRetCode, m_iPriceBookID)
                 ExtValue = FieldPrice
                 winPMC.SetPriceModValue("Interior Frame Extension", FieldPrice)
                 AddPricingHistory("Interior Frame Extension", FieldPrice, iUnit, -1.0!, WeltaRia.Data.ModelTypeConstants.ModelTypeGeneric, -1.0!, "=", 59742, ExtValue)
@@ -184,7 +184,7 @@ Partial Public Class GeneratedScript_Pricing
             dWidth = winPMC.ContainingUnit.Width
             ' This table is keyed by side count alone, with no material in its name, to match the
             ' missing material check.
-            FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 2 to 12 3 Sides", "0", dWidth, 0.0, iRetCode, m_iPriceBookID)
+            FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 2 to 12 3 Sides", "0", dWidth, 0.0F, iRetCode, m_iPriceBookID)
             ExtValue = FieldPrice
             winPMC.SetPriceModValue("Interior Frame Extension", FieldPrice)
             AddPricingHistory("Interior Frame Extension", FieldPrice, iUnit, -1.0!, WeltaRia.Data.ModelTypeConstants.ModelTypeGeneric, -1.0!, "=", 59728, ExtValue)
@@ -198,7 +198,7 @@ Partial Public Class GeneratedScript_Pricing
             iRetCode = 0
             Dim dWidth As Double
             dWidth = winPMC.ContainingUnit.Width
-            FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 2 to 12 4 Sides", "0", dWidth, 0.0, iRetCode, m_iPriceBookID)
+            FieldPrice = DataAccess.LookupPricingDim("Slider 2Plus2 Int Ext 2 to 12 4 Sides", "0", dWidth, 0.0F, iRetCode, m_iPriceBookID)
             ExtValue = FieldPrice
             winPMC.SetPriceModValue("Interior Frame Extension", FieldPrice)
             AddPricingHistory("Interior Frame Extension", FieldPrice, iUnit, -1.0!, WeltaRia.Data.ModelTypeConstants.ModelTypeGeneric, -1.0!, "=", 59729, ExtValue)

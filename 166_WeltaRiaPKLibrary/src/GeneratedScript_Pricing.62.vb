@@ -43,7 +43,7 @@ Partial Public Class GeneratedScript_Pricing
         ' Option lookups are keyed on the containing unit's width, while the base price tiers
         ' use the frame width answer.
         dDimValue = winPMC.ContainingUnit.Width
-        dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options LowE Argon", "0", dDimValue, 0.0, priceDimResult, Me.m_iPriceBookID)
+        dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options LowE Argon", "0", dDimValue, 0.0F, priceDimResult, Me.m_iPriceBookID)
         Dim dAdded As Single = dPriceModValue
         winPMC.SetPriceModValue("Low E Argon Glass", dPriceModValue)
         AddPricingHistory("Low E Argon Glass", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59780, dAdded, False)
@@ -60,7 +60,7 @@ Partial Public Class GeneratedScript_Pricing
         Dim dDimValue As Single
         Dim priceDimResult As PricingReturnCodes
         dDimValue = winPMC.ContainingUnit.Width
-        dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options LowE Argon", "0", dDimValue, 0.0, priceDimResult, Me.m_iPriceBookID)
+        dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options LowE Argon", "0", dDimValue, 0.0F, priceDimResult, Me.m_iPriceBookID)
         Dim dAdded As Single = dPriceModValue
         ' dAdded keeps this panel's own amount for the history, while dPriceModValue becomes the
         ' running total.
@@ -77,7 +77,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dDimValue As Single
       Dim priceDimResult As PricingReturnCodes
       dDimValue = winPMC.ContainingUnit.Width
-      dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options VGroove", "0", dDimValue, 0.0, priceDimResult, Me.m_iPriceBookID)
+      dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options VGroove", "0", dDimValue, 0.0F, priceDimResult, Me.m_iPriceBookID)
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("V-Groove Glass", dPriceModValue)
       AddPricingHistory("V-Groove Glass", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59782, dAdded, False)
@@ -89,7 +89,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dDimValue As Single
       Dim priceDimResult As PricingReturnCodes
       dDimValue = winPMC.ContainingUnit.Width
-      dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options VGroove", "0", dDimValue, 0.0, priceDimResult, Me.m_iPriceBookID)
+      dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options VGroove", "0", dDimValue, 0.0F, priceDimResult, Me.m_iPriceBookID)
       Dim dAdded As Single = dPriceModValue
       dPriceModValue += winPMC.GetPriceModValue("V-Groove Glass")
       winPMC.SetPriceModValue("V-Groove Glass", dPriceModValue)
@@ -103,7 +103,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dDimValue As Single
       Dim priceDimResult As PricingReturnCodes
       dDimValue = winPMC.ContainingUnit.Width
-      dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey", "0", dDimValue, 0.0, priceDimResult, Me.m_iPriceBookID)
+      dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey", "0", dDimValue, 0.0F, priceDimResult, Me.m_iPriceBookID)
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Bronze Glass", dPriceModValue)
       AddPricingHistory("Bronze Glass", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59784, dAdded, False)
@@ -115,7 +115,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dDimValue As Single
       Dim priceDimResult As PricingReturnCodes
       dDimValue = winPMC.ContainingUnit.Width
-      dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey", "0", dDimValue, 0.0, priceDimResult, Me.m_iPriceBookID)
+      dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey", "0", dDimValue, 0.0F, priceDimResult, Me.m_iPriceBookID)
       Dim dAdded As Single = dPriceModValue
       dPriceModValue += winPMC.GetPriceModValue("Bronze Glass")
       winPMC.SetPriceModValue("Bronze Glass", dPriceModValue)
@@ -127,7 +127,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dDimValue As Single
       Dim priceDimResult As PricingReturnCodes
       dDimValue = winPMC.ContainingUnit.Width
-      dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey", "0", dDimValue, 0.0, priceDimResult, Me.m_iPriceBookID)
+      dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey", "0", dDimValue, 0.0F, priceDimResult, Me.m_iPriceBookID)
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Grey Glass", dPriceModValue)
       AddPricingHistory("Grey Glass", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59786, dAdded, False)
@@ -139,7 +139,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dDimValue As Single
       Dim priceDimResult As PricingReturnCodes
       dDimValue = winPMC.ContainingUnit.Width
-      dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey", "0", dDimValue, 0.0, priceDimResult, Me.m_iPriceBookID)
+      dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey", "0", dDimValue, 0.0F, priceDimResult, Me.m_iPriceBookID)
       Dim dAdded As Single = dPriceModValue
       dPriceModValue += winPMC.GetPriceModValue("Grey Glass")
       winPMC.SetPriceModValue("Grey Glass", dPriceModValue)
@@ -185,7 +185,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dDimValue As Single
       Dim priceDimResult As PricingReturnCodes
       dDimValue = winPMC.ContainingUnit.Width
-      dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Interior J 3 sides", "0", dDimValue, 0.0, priceDimResult, Me.m_iPriceBookID)
+      dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Interior J 3 sides", "0", dDimValue, 0.0F, priceDimResult, Me.m_iPriceBookID)
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Interior PVC J Trim", dPriceModValue)
       AddPricingHistory("Interior PVC J Trim", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59821, dAdded, False)
@@ -196,7 +196,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dDimValue As Single
       Dim priceDimResult As PricingReturnCodes
       dDimValue = winPMC.ContainingUnit.Width
-      dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Interior J 4 sides", "0", dDimValue, 0.0, priceDimResult, Me.m_iPriceBookID)
+      dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Interior J 4 sides", "0", dDimValue, 0.0F, priceDimResult, Me.m_iPriceBookID)
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Interior PVC J Trim", dPriceModValue)
       AddPricingHistory("Interior PVC J Trim", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59822, dAdded, False)

@@ -45,7 +45,7 @@ PmSt_62732:
         If (winProps.DV8_FrameHeightValue >= 6 AndAlso winProps.DV8_FrameHeightValue < 12) Then
             ' The unit width is the lookup key into the table for the active price book.
             PMValue = winPMC.ContainingUnit.Width
-            PMValue = Me.DataAccess.LookupPricingDim("Transom Rect Triple LowE", "0", PMValue, 0.0, 0, Me.m_iPriceBookID)
+            PMValue = Me.DataAccess.LookupPricingDim("Transom Rect Triple LowE", "0", PMValue, 0.0F, 0, Me.m_iPriceBookID)
             GoTo PmEnd_62732
 
 
@@ -57,7 +57,7 @@ PmEnd_62732:
 PmSt_62733:
         If (winProps.DV8_FrameHeightValue >= 12 AndAlso winProps.DV8_FrameHeightValue < 20) Then
             PMValue = winPMC.ContainingUnit.Width
-            PMValue = Me.DataAccess.LookupPricingDim("Transom Rect Triple LowE H20", "0", PMValue, 0.0, 0, Me.m_iPriceBookID)
+            PMValue = Me.DataAccess.LookupPricingDim("Transom Rect Triple LowE H20", "0", PMValue, 0.0F, 0, Me.m_iPriceBookID)
             GoTo PmEnd_62733
 
 
@@ -70,7 +70,7 @@ PmSt_62734:
         ' Heights from 20 up to 28 use the same H20 table as the 12 to 20 band.
         If (winProps.DV8_FrameHeightValue >= 20 AndAlso winProps.DV8_FrameHeightValue < 28) Then
             PMValue = winPMC.ContainingUnit.Width
-            PMValue = Me.DataAccess.LookupPricingDim("Transom Rect Triple LowE H20", "0", PMValue, 0.0, 0, Me.m_iPriceBookID)
+            PMValue = Me.DataAccess.LookupPricingDim("Transom Rect Triple LowE H20", "0", PMValue, 0.0F, 0, Me.m_iPriceBookID)
             GoTo PmEnd_62734
 
 
@@ -82,7 +82,7 @@ PmEnd_62734:
 PmSt_62735:
         If (winProps.DV8_FrameHeightValue >= 28 AndAlso winProps.DV8_FrameHeightValue < 36) Then
             PMValue = winPMC.ContainingUnit.Width
-            PMValue = Me.DataAccess.LookupPricingDim("Transom Rect Triple LowE H28", "0", PMValue, 0.0, 0, Me.m_iPriceBookID)
+            PMValue = Me.DataAccess.LookupPricingDim("Transom Rect Triple LowE H28", "0", PMValue, 0.0F, 0, Me.m_iPriceBookID)
             GoTo PmEnd_62735
 
 

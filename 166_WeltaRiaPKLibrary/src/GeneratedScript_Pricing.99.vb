@@ -20,7 +20,7 @@ Private Sub GeneratePriceMods_PB7_R88397(ByVal wsProps As GeneratedScript_Pricin
         ' The containing unit's width is the lookup key. The result replaces the width in tempPM.
         tempPM = winPMC.ContainingUnit.Width
         Dim lpr_ As PricingReturnCodes
-        tempPM = DataAccess.LookupPricingDim("Slider Wide Sash Glass Triple LowEplus", "0", tempPM, 0.0, lpr_, m_iPriceBookID)
+        tempPM = DataAccess.LookupPricingDim("Slider Wide Sash Glass Triple LowEplus", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("LowE-Plus Glass - Stock", tempPM)
         ' The "=" entry records that the stock value was set outright, overwriting any earlier
@@ -34,7 +34,7 @@ Private Sub GeneratePriceMods_PB7_R88397(ByVal wsProps As GeneratedScript_Pricin
         If (winProps.iPType = ProductTypes.SliderChop ) Then
         tempPM = winPMC.ContainingUnit.Width
         Dim lpr_ As PricingReturnCodes
-        tempPM = DataAccess.LookupPricingDim("Slider Wide Sash Glass Triple Loweplus Quad", "0", tempPM, 0.0, lpr_, m_iPriceBookID)
+        tempPM = DataAccess.LookupPricingDim("Slider Wide Sash Glass Triple Loweplus Quad", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("LowE-Plus Glass - Stock", tempPM)
         AddPricingHistory("LowE-Plus Glass - Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 88403, tempPM2, False)
@@ -48,7 +48,7 @@ Private Sub GeneratePriceMods_PB7_R88397(ByVal wsProps As GeneratedScript_Pricin
         If (winProps.iPType = ProductTypes.SliderSC AndAlso (winProps.QV32_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Left") AndAlso (IsVisible(winProps.Q32_UnitType_OperatingPanelExteriorView))) OrElse (winProps.iPType = ProductTypes.SliderSC AndAlso (winProps.QV32_UnitType_OperatingPanelExteriorViewAnswer = "Center Panel Operating Right") AndAlso (IsVisible(winProps.Q32_UnitType_OperatingPanelExteriorView))) Then
         tempPM = winPMC.ContainingUnit.Width
         Dim lpr_ As PricingReturnCodes
-        tempPM = DataAccess.LookupPricingDim("Slider Wide Sash Glass Triple LowEplus OXO", "0", tempPM, 0.0, lpr_, m_iPriceBookID)
+        tempPM = DataAccess.LookupPricingDim("Slider Wide Sash Glass Triple LowEplus OXO", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("LowE-Plus Glass - Stock", tempPM)
         AddPricingHistory("LowE-Plus Glass - Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 88404, tempPM2, False)
@@ -63,7 +63,7 @@ Private Sub GeneratePriceMods_PB7_R88397(ByVal wsProps As GeneratedScript_Pricin
         If (winProps.iPType = ProductTypes.SliderSC AndAlso (winProps.QV32_UnitType_OperatingPanelExteriorViewAnswer <> "Center Panel Operating Left") AndAlso (IsVisible(winProps.Q32_UnitType_OperatingPanelExteriorView))) AndAlso (winProps.QV32_UnitType_OperatingPanelExteriorViewAnswer <> "Center Panel Operating Right") AndAlso (IsVisible(winProps.Q32_UnitType_OperatingPanelExteriorView)) Then
         tempPM = winPMC.ContainingUnit.Width
         Dim lpr_ As PricingReturnCodes
-        tempPM = DataAccess.LookupPricingDim("Slider Wide Sash Glass Tiple LowePLus XOOnOOX", "0", tempPM, 0.0, lpr_, m_iPriceBookID)
+        tempPM = DataAccess.LookupPricingDim("Slider Wide Sash Glass Tiple LowePLus XOOnOOX", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("LowE-Plus Glass - Stock", tempPM)
         AddPricingHistory("LowE-Plus Glass - Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 88405, tempPM2, False)
@@ -159,7 +159,7 @@ Private Sub GeneratePriceMods_PB7_R63123(ByVal wsProps As GeneratedScript_Pricin
         If (winProps.QV4_Glass_GlazingMethodAnswer = "Triple - Sealed Unit") AndAlso (IsVisible(winProps.Q4_Glass_GlazingMethod)) AndAlso (winProps.QV36_Glass_GlassTypeAnswer = "Low-E/Argon") AndAlso (IsVisible(winProps.Q36_Glass_GlassType)) Then
         tempPM = winPMC.ContainingUnit.Width
         Dim lpr_ As PricingReturnCodes
-        tempPM = DataAccess.LookupPricingDim("Panel SL Wide Sash Glass Triple", "0", tempPM, 0.0, lpr_, m_iPriceBookID)
+        tempPM = DataAccess.LookupPricingDim("Panel SL Wide Sash Glass Triple", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         ' Uses "+", so the lookup is added to any Triple Thermo amount already in the container
         ' rather than replacing it. Running this twice would double-count.
@@ -174,7 +174,7 @@ Private Sub GeneratePriceMods_PB7_R63123(ByVal wsProps As GeneratedScript_Pricin
         If (winProps.QV4_Glass_GlazingMethodAnswer = "Laminated - Sealed Unit") AndAlso (IsVisible(winProps.Q4_Glass_GlazingMethod)) AndAlso (winProps.QV36_Glass_GlassTypeAnswer = "Low-E/Argon") AndAlso (IsVisible(winProps.Q36_Glass_GlassType)) Then
         tempPM = winPMC.ContainingUnit.Width
         Dim lpr_ As PricingReturnCodes
-        tempPM = DataAccess.LookupPricingDim("Panel SL Wide Sash Glass Laminated", "0", tempPM, 0.0, lpr_, m_iPriceBookID)
+        tempPM = DataAccess.LookupPricingDim("Panel SL Wide Sash Glass Laminated", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         ' Adds onto the existing Laminated Glass amount, as with Triple Thermo.
         tempPM = tempPM + winPMC.GetPriceModValue("Laminated Glass")
@@ -189,7 +189,7 @@ Private Sub GeneratePriceMods_PB7_R63123(ByVal wsProps As GeneratedScript_Pricin
         If (winProps.iSeriesID = 19) AndAlso (winProps.QV36_Glass_GlassTypeAnswer = "Internal Blinds (Raise/Lower, TIlt)") AndAlso (IsVisible(winProps.Q36_Glass_GlassType)) Then
         tempPM = winPMC.ContainingUnit.Width
         Dim lpr_ As PricingReturnCodes
-        tempPM = DataAccess.LookupPricingDim("Panel SL Wide Sash Glass Blinds", "0", tempPM, 0.0, lpr_, m_iPriceBookID)
+        tempPM = DataAccess.LookupPricingDim("Panel SL Wide Sash Glass Blinds", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("Internal Blinds", tempPM)
         AddPricingHistory("Internal Blinds", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 63777, tempPM2, False)
@@ -203,7 +203,7 @@ Private Sub GeneratePriceMods_PB7_R63123(ByVal wsProps As GeneratedScript_Pricin
         If (winProps.QV36_Glass_GlassTypeAnswer = "Bronze, Low-E/Argon") Then
         tempPM = winPMC.ContainingUnit.Width
         Dim lpr_ As PricingReturnCodes
-        tempPM = DataAccess.LookupPricingDim("Panel SL Wide Sash Glass Bronze or Grey", "0", tempPM, 0.0, lpr_, m_iPriceBookID)
+        tempPM = DataAccess.LookupPricingDim("Panel SL Wide Sash Glass Bronze or Grey", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("Bronze Glass", tempPM)
         AddPricingHistory("Bronze Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 63778, tempPM2, False)
@@ -216,7 +216,7 @@ Private Sub GeneratePriceMods_PB7_R63123(ByVal wsProps As GeneratedScript_Pricin
         If (winProps.QV36_Glass_GlassTypeAnswer = "Grey, Low-E/Argon") Then
         tempPM = winPMC.ContainingUnit.Width
         Dim lpr_ As PricingReturnCodes
-        tempPM = DataAccess.LookupPricingDim("Panel SL Wide Sash Glass Bronze or Grey", "0", tempPM, 0.0, lpr_, m_iPriceBookID)
+        tempPM = DataAccess.LookupPricingDim("Panel SL Wide Sash Glass Bronze or Grey", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("Grey Glass", tempPM)
         AddPricingHistory("Grey Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 63779, tempPM2, False)
@@ -236,7 +236,7 @@ Private Sub GeneratePriceMods_PB7_R63124(ByVal wsProps As GeneratedScript_Pricin
         If (winProps.QV36_Glass_GlassTypeAnswer = "Low-E/Argon") AndAlso (IsVisible(winProps.Q36_Glass_GlassType)) Then
         tempPM = winPMC.ContainingUnit.Width
         Dim lpr_ As PricingReturnCodes
-        tempPM = DataAccess.LookupPricingDim("Slider Ren S2 Glass Option Low E", "0", tempPM, 0.0, lpr_, m_iPriceBookID)
+        tempPM = DataAccess.LookupPricingDim("Slider Ren S2 Glass Option Low E", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("Low E Argon Glass", tempPM)
         AddPricingHistory("Low E Argon Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 63780, tempPM2, False)
@@ -250,7 +250,7 @@ Private Sub GeneratePriceMods_PB7_R63124(ByVal wsProps As GeneratedScript_Pricin
         Dim lpr_ As PricingReturnCodes
         ' Bronze and grey share the same table. Their answers exclude each other, so only one is
         ' set per window.
-        tempPM = DataAccess.LookupPricingDim("Slider Ren S2 Glass Bronze Grey dbl", "0", tempPM, 0.0, lpr_, m_iPriceBookID)
+        tempPM = DataAccess.LookupPricingDim("Slider Ren S2 Glass Bronze Grey dbl", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("Bronze Glass", tempPM)
         AddPricingHistory("Bronze Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 63781, tempPM2, False)
@@ -262,7 +262,7 @@ Private Sub GeneratePriceMods_PB7_R63124(ByVal wsProps As GeneratedScript_Pricin
         If (winProps.QV36_Glass_GlassTypeAnswer = "Grey, Low-E/Argon") Then
         tempPM = winPMC.ContainingUnit.Width
         Dim lpr_ As PricingReturnCodes
-        tempPM = DataAccess.LookupPricingDim("Slider Ren S2 Glass Bronze Grey dbl", "0", tempPM, 0.0, lpr_, m_iPriceBookID)
+        tempPM = DataAccess.LookupPricingDim("Slider Ren S2 Glass Bronze Grey dbl", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("Grey Glass", tempPM)
         AddPricingHistory("Grey Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 63782, tempPM2, False)

@@ -10,7 +10,7 @@ Imports ZALDETIA.DataService
 
 
 Partial Public Class GeneratedScript_Pricing
-    Inherits Pricing.NonCS_Pricing
+    Inherits NonCS_Pricing
 
     ''' <summary>
     ''' Entry point for the panel layout rule. Each test needs both the right answer and a visible

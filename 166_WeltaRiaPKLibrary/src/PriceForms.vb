@@ -10,7 +10,7 @@ Inherits NonCS_Pricing
 
 #Region "PB1 Sub-classes"
 
-Partial Private Class WindowInfo_PB1
+Partial Friend Class WindowInfo_PB1
 
 ' Code to Initialize this window's questions
 <JitInPKCachingAttribute()> _

@@ -139,7 +139,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
       End Set
    End Property
 
-   Public Property FillStyle() As DorroTo.RenderControl.Primes.PrimeFill
+   Public Property FillStyle() As DorroTo.RenderControl.Primes.PrimeFill Implements IAdvancedDrawingParametric.FillStyle
       Get
          Return oFillStyle
       End Get

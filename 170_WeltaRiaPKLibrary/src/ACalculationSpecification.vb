@@ -38,9 +38,16 @@ Public MustInherit Class ACalculationSpecification
     ''' only what CopyFromExisting copies. It registers itself like any new instance.
     ''' </summary>
     Public Overridable Function Clone() As ACalculationSpecification Implements ICalculationSpecification.Clone
-        Dim oNewStandardCalculationSpecification As New StandardCalculationSpecifications(AssignedADP)
+        Dim oNewStandardCalculationSpecification As ACalculationSpecification = GetClonedInstance()
         oNewStandardCalculationSpecification.CopyFromExisting(Me)
         Return oNewStandardCalculationSpecification
+    End Function
+    ''' <summary>
+    ''' The new instance Clone copies into: a StandardCalculationSpecifications here, the subclass's own type where it
+    ''' overrides this.
+    ''' </summary>
+    Protected Overridable Function GetClonedInstance() As ACalculationSpecification
+        Return New StandardCalculationSpecifications(AssignedADP)
     End Function
     Public Overridable Sub CopyFromExisting(ByVal SourceObject As ACalculationSpecification) Implements ICalculationSpecification.CopyFromExisting
         ParallelingRadiusDrawingType = SourceObject.ParallelingRadiusDrawingType

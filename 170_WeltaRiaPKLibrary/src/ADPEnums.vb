@@ -86,14 +86,6 @@ Public Enum CappingOptions
     Standard = 0
     Extend = 1
 End Enum
-Public Enum CompairOperators
-    DoesEqual = 0
-    DoesNotEqual = 1
-    LessThan = 2
-    LessThanOrEquals = 3
-    GreaterThan = 4
-    GreaterThanOrEqual = 5
-End Enum
 Public Enum ComponentLocations
     NotSpecified = 0 ' Do not use this reserved for special cases
     LeftSide = 1
@@ -112,10 +104,6 @@ End Enum
 Public Enum ComponentTypes
     Line = 0
     Radius = 1
-End Enum
-Public Enum ConjunctionOperators
-    AndOperator = 0
-    OrOperator = 1
 End Enum
 Public Enum ContainerParametricTypes ' Do not exceed 19 characters
     NotSpecified = 0

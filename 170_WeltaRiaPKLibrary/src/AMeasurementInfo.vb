@@ -63,6 +63,9 @@ Public MustInherit Class AMeasurementInfo
     End Property
     Private m_SizingMethodSetByUser As Boolean
 
+    ''' <summary>Why the sizing method is what it is (253's IMeasurementInfo names it; this older class lacked it).</summary>
+    Public Property SizingMethodReason() As MeasurementSizingMethodReasons Implements IMeasurementInfo.SizingMethodReason
+
 #End Region
 
 #Region "Serialization Functions"
@@ -83,7 +86,7 @@ Public MustInherit Class AMeasurementInfo
 
         ' The flag is written only when True; on load a missing node leaves the default False, so
         ' both states round-trip.
-        If m_SizingMethodSetByUser = True Then XmlUtilities.WriteNodeValueAttr(writer, "SizingMethodSetByUser", m_SizingMethodSetByUser.ToString, False)
+        If m_SizingMethodSetByUser = True Then writer.WriteNodeValueAttr( "SizingMethodSetByUser", m_SizingMethodSetByUser.ToString, False)
 
         ' Derived content goes inside the root element and after its attributes, because XmlWriter
         ' rejects attributes once child content has been written.

@@ -99,7 +99,7 @@ Public Class ContainerParametric
 
 #Region "Extened Properties"
 
-    Public Overrides ReadOnly Property IsContainerParametric() As Object
+    Public Overrides ReadOnly Property IsContainerParametric() As Boolean
         Get
             Return True
         End Get

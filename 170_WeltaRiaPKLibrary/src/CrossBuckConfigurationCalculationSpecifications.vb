@@ -6,6 +6,18 @@ Public Class CrossBuckConfigurationCalculationSpecifications
     Public Enum CrossRailSplitOptions
         SplitTopLeftToBottomRightRail = 0
         SplitBottomLeftToTopRightRail = 1
+        ' Members the PK libraries name (appended).
+        BottomLeftToTopRightOnly = 2
+        TopLeftToBottomRightOnly = 3
+        NotSpecified = 4
+        SplitByTopLeftToBottomRightRail = 5
+        SplitByBottomLeftToTopRightRail = 6
+        ' Members the PK libraries name (appended).
+        Diagonal = 19
+        Inverse_Diagonal = 20
+        Inverse_Rail_Only = 21
+        NoSplit = 22
+        Rail_Only = 23
     End Enum
 
 #End Region
@@ -38,6 +50,9 @@ Public Class CrossBuckConfigurationCalculationSpecifications
 #End Region
 
 #Region "Constructors"
+
+    ''' <summary>How the rails draw (copied onto each rail before it draws); Nothing keeps their own. Missing from the first commit.</summary>
+    Public Property RailDrawingSettings As ADPDrawingSettings
 
     Public Sub New(ByVal NewAssignedADP As AAdvacnedDrawingParametric)
         MyBase.New(NewAssignedADP)

@@ -118,10 +118,17 @@ Public Class SpecialConfigurationParametric
 
         ''Get all child draw layers
         For Each oDrawChild As AAdvacnedDrawingParametric In ChildParametrics
-            oDrawLayers.AddRange(oDrawChild.DrawMeLayers(oALLayers))
+            If ShouldDrawChildParametric(oDrawChild) Then oDrawLayers.AddRange(oDrawChild.DrawMeLayers(oALLayers))
         Next
 
         Return oDrawLayers
+    End Function
+
+    ''' <summary>
+    ''' Whether DrawMeLayers draws a child: every child, unless a configuration hides one (CrossBuck's split rails).
+    ''' </summary>
+    Protected Overridable Function ShouldDrawChildParametric(ByVal child As AAdvacnedDrawingParametric) As Boolean
+        Return True
     End Function
 
     ''' <summary>
@@ -214,6 +221,20 @@ Public Class SpecialConfigurationParametric
         ThreeBottomTwoTop = 3
         ClippedCorners = 4
         [Special] = 5
+        ' Members the PK libraries name (appended).
+        Circle = 22
+        ClippedCornersPattern = 23
+        CornerRadius = 24
+        Corners = 25
+        CrossBucks = 26
+        DoubleCrossBuck = 27
+        OnePanelRadius = 28
+        SpecialPattern = 29
+        ThreeBottomTwoTopPattern = 30
+        WoodInsertPanel = 31
+        ' Members the PK libraries name (appended).
+        CircleInset = 50
+        NotSet = 51
     End Enum
 #End Region
 

@@ -8,6 +8,9 @@ Public Class StileAndRailGlassPanelCalculationSpecifications
         FromPanel
         FromGlass
         FromBeadingDetail
+        ' Members the PK libraries name (appended).
+        Automated = 6
+        Manual = 7
     End Enum
 
     ''' <summary>

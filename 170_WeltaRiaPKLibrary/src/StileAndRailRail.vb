@@ -45,7 +45,7 @@ Public Class StileAndRailRail
         DrawingSettings.LayerName = "Rail"
         DrawingSettings.LayerDrawOrder = 100
         DrawingSettings.SelectionOrder = 100
-        ShapeLookupList = MetaDataLists.TwoDimensionalShapeMetadataLists.RailList
+        ShapeLookupList = TwoDimensionalShapeMetadataLists.RailList
     End Sub
 
     Public Overrides Sub Dispose()
@@ -86,7 +86,7 @@ Public Class StileAndRailRail
         Me.OnRecalculated(RecalculationSource, LastRecalculationSource, RecalculationDirection)
     End Sub
 
-    Public Overrides Function DrawComponentBreakout(ByRef XLocation As Double, ByRef YLocation As Double, ByVal DrawReporting As Boolean, ByVal ReportingSettings As ProWrite.StandardDimensionReportingLocations) As ArrayList
+    Public Overrides Function DrawComponentBreakout(ByRef XLocation As Double, ByRef YLocation As Double, ByVal DrawReporting As Boolean, ByVal ReportingSettings As StandardDimensionReportingLocations) As ArrayList
         Dim oReturnArray As New ArrayList
         Dim oTrimCopy As New StileAndRailRail
         oTrimCopy.CopyFromExisting(Me)
@@ -133,4 +133,11 @@ Public Class StileAndRailRail
         Return NewObj
     End Function
 
+    ''' <summary>
+    ''' Asks for the default face dimension when none is set (StileAndRailSlab calls it on its stiles and rails).
+    ''' Missing from the first commit; written from its callers.
+    ''' </summary>
+    Public Sub RequestDefaultFaceDimensionIfNotSet()
+        If FaceDimension <= 0 Then OnDefaultPropertyRequested(ExtendedMeasurementTypes.FaceDimension)
+    End Sub
 End Class

@@ -8,6 +8,8 @@ Public Class StileAndRailWoodPanelCalculationSpecifications
         FromGlass
         SequentiallyFromPanel
         SequentiallyFromGlass
+        ' Members the PK libraries name (appended).
+        OffsetFromDefault = 6
     End Enum
 
 #End Region
@@ -29,6 +31,9 @@ Public Class StileAndRailWoodPanelCalculationSpecifications
 #End Region
 
 #Region "Properties"
+
+    ''' <summary>How the raised detail draws; Nothing draws it as the panel. Missing from the first commit.</summary>
+    Public Property RaisedDetailDrawingSettings As ADPDrawingSettings
 
     Public Property RaisedPanelOffsets() As Dictionary(Of Integer, OffsetSettings)
         Get

@@ -1,4 +1,4 @@
-Imports WeltaRia.Parametrics.GeneralMath
+Imports ZALDETIA.CommonLibrary.GeneralMath
 Imports WeltaRia.Parametrics.Glass
 Imports WeltaRia.Parametrics.ConnectorTypes
 Imports WeltaRia.Parametrics.GeneralMath.ParametricSegments

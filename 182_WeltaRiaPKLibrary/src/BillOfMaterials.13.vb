@@ -375,7 +375,7 @@ Partial Public Class BillOfMaterials
         Dim conn As SqlClient.SqlConnection = Nothing
         Try
             Dim sql As String = "SELECT Code, MaterialCost, dbo.STD_getTotalBOMTreeCost(Code, 1, 1) AS LabourCost, dbo.STD_getTotalBOMTreeCost(Code, 0, 1) AS BOMCost, dbo.STD_getTotalOutsourcedTreeCost(ItemMasters.Code, 0, 1, CASE WHEN (SELECT COUNT(PrimaryItemMasterID) FROM AssociatedItemMasters WHERE PrimaryItemMasterID = Itemmasters.ID) > 0 THEN 1 ELSE 0 END) AS ServiceJobCost FROM ItemMasters WHERE Code IN (" & listString & ") AND IsDeleted = 0"
-            Dim constr As String = CType(WeltaRia.VSAPKLibrary.ParadigmPlusAppConfig, WeltaRia.ParadigmPlusAppConfig).CenterpointConnectionString
+            Dim constr As String = CType(ParadigmPlusAppConfig, WeltaRia.ParadigmPlusAppConfig).CenterpointConnectionString
             If constr.ToUpper.Contains("WTSTEST") Then constr = "server=10.12.23.22\fenmero;uid=<user>;pwd=<password>;database=StandardFENMERO"
             conn = New SqlClient.SqlConnection(constr)
             conn.Open()

@@ -195,7 +195,7 @@ Partial Public Class BillOfMaterials
                 If Params.Attributes.ReferenceWindow.glass.Count > 0 Then
                     'Assuming SOLNEVO only supports 1 lite windows
                     Dim oGlass As Glass = Params.Attributes.ReferenceWindow.glass(0)
-                    Select Case CType(Params.Attributes.ReferenceWindow.Grillepattern.GPI, WeltaRia.GrillePatternGPI)
+                    Select Case CType(Params.Attributes.ReferenceWindow.Grillepattern.GPI, GrillePatternGPI)
                         Case GrillePatternGPI.Custom, GrillePatternGPI.SnapInGrilles
                             ' Custom and snap-in grilles use the same format as SDL, width first,
                             ' so 3 wide by 2 high gives "Division = 3x2".

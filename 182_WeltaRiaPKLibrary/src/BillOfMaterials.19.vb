@@ -11,7 +11,7 @@ Partial Public Class BillOfMaterials
         Dim Bar As GrilleBar
         Dim WindowAngle_Dbl As Double
         Dim UnitsGrilleSettings As UnitsGrillesSettings
-        Dim GrilleSettings As GrilleSettings
+        Dim GrilleSettings As GrilleBOMSettings
         Dim BarLine As LineSegment
         Dim BarArc As RadiusSegment
         Dim ParallelBarLine As LineSegment

@@ -13,7 +13,7 @@ Partial Public Class BillOfMaterials
   ''' and radial bar positions along the top or bottom. Bar-length labels and arc-radius labels
   ''' follow.
   ''' </summary>
-  Private Sub DrawGrilleDimensions(ByVal oWindow As WeltaRia.Window, ByVal oGlass As WeltaRia.Glass, ByVal GBBom() As GrilleBarBom, ByVal gSettings As BillOfMaterials.DrawingDimensionProperties, ByVal gBOMSettings As GrilleSettings)
+  Private Sub DrawGrilleDimensions(ByVal oWindow As WeltaRia.Window, ByVal oGlass As WeltaRia.Glass, ByVal GBBom() As GrilleBarBom, ByVal gSettings As BillOfMaterials.DrawingDimensionProperties, ByVal gBOMSettings As GrilleBOMSettings)
     If Len(gSettings.LayerName) = 0 Then gSettings.LayerName = "Grille Dimensions"
     Dim oPCG As New DorroTo.RenderControl.Primes.LayerContainer(gSettings.LayerName)
     ' The layer starts hidden. It becomes visible only when the parent holds exactly one window

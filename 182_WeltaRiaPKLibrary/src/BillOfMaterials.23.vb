@@ -49,7 +49,7 @@ ByVal DimOrientation As DimOrient, ByVal TextHeight As Single, ByVal RoundOutput
 
         Select Case DimOrientation
             Case DimOrient.Aligned
-                LineOrientation = DimensionOrientation.Aligned
+                LineOrientation = DimensionOrientation.Angle
             Case DimOrient.Horizontal
                 LineOrientation = DimensionOrientation.Horizontal
             Case DimOrient.Vertical
@@ -124,7 +124,7 @@ ByVal DimOrientation As DimOrient, ByVal TextHeight As Single, ByVal RoundOutput
     End Function
 
     Private Sub ReportGrilles(ByRef oW As WeltaRia.Window, ByVal oGlass As WeltaRia.Glass, ByVal GlassNum As Integer, _
-                                     ByVal GBBom As GrilleBarBom(), ByVal SurroundBom As GrilleBarBom(), ByVal GrilleLocation As GATypes, ByVal GrilleSettings As GrilleSettings)
+                                     ByVal GBBom As GrilleBarBom(), ByVal SurroundBom As GrilleBarBom(), ByVal GrilleLocation As GATypes, ByVal GrilleSettings As GrilleBOMSettings)
         Dim oAssembly As ZALDETIA.CommonLibrary.MultilevelBom
         Dim bLocalDebug As Boolean = True
 

@@ -14,7 +14,7 @@ Imports WeltaRia
 
 
 Partial Public Class BillOfMaterials
-    Inherits WeltaRia.Models.Scripts.Generated.Scripts.GeneratedScript_BillOfMaterials
+    Inherits GeneratedScript_BillOfMaterials
 #Region " Glass "
 
     ''' <summary>

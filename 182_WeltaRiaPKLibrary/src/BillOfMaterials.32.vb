@@ -578,6 +578,14 @@ Partial Public Class BillOfMaterials : Inherits GeneratedScript_BillOfMaterials
         End Property
     End Class
 
+    Public Class GrilleBarBOMList
+        Inherits List(Of GrilleBarBom)
+    End Class
+
+    Public Class NotchLocationList
+        Inherits List(Of NotchLocation)
+    End Class
+
     Public Class NotchLocation
         Public x As Single
         Public y As Single
@@ -791,7 +799,9 @@ Partial Public Class BillOfMaterials : Inherits GeneratedScript_BillOfMaterials
         Public DrawGrilleDimensions As Boolean
         Public LayerName As String
     End Structure
-    Public Structure GrilleSettings
+    ' The grille settings that NonCS_BillOfMaterials' grille hooks take as GrilleBOMLogic.GrilleBOMSettings (GrilleBOMLogic
+    ' is this class: a project import), with the window, glass, location and bar lists they read.
+    Public Structure GrilleBOMSettings
         Public Coping_Offset_4_Sides As Single
         Public Coping_Offset As OffsetOrientation
         Public Glass_Based As Boolean
@@ -806,6 +816,12 @@ Partial Public Class BillOfMaterials : Inherits GeneratedScript_BillOfMaterials
         Public HasGrilles As Boolean
         Public SplitBarAtWideCheckRail As Boolean
         Public GrilleDrawingSettings As DrawingDimensionPropertiesCollection
+        Public SourceWindow As AWindow
+        Public SourceGlass As Glass
+        Public GrilleLocation As GATypes
+        Public OriginalGrilleBOM As GrilleBarBOMList
+        Public ParsedGrilleBOM As GrilleBarBOMList
+        Public OriginalSurroundGrilleBOM As GrilleBarBOMList
     End Structure
     Public Enum HorizontalDimLocations
         Below

@@ -23,6 +23,7 @@ Partial Public Class BillOfMaterials
         Dim LeftSideEndWorkType As String
         Dim RightSideEndWorkType As String
         Dim HeadEndWorkType As String
+        Dim Coping_Offset_4_Sides As Single
     End Structure
 
     ''' <summary>
@@ -53,9 +54,9 @@ Partial Public Class BillOfMaterials
     End Enum
 
     Public Structure UnitsGrillesSettings
-        Dim InteriorGrilles As GrilleSettings
-        Dim InternalGrilles As GrilleSettings
-        Dim ExteriorGrilles As GrilleSettings
+        Dim InteriorGrilles As GrilleBOMSettings
+        Dim InternalGrilles As GrilleBOMSettings
+        Dim ExteriorGrilles As GrilleBOMSettings
     End Structure
 
     Public Enum VerticalDimLocations

@@ -16,7 +16,7 @@ Partial Public Class BillOfMaterials
     ''' entries into quantities. The same GBArrList instance is cleared, refilled and returned.
     ''' Merged-away entries stay in it with Quantity 0.
     ''' </summary>
-    Public Function ParseGrilleBars(ByVal ow As Window, ByRef GBBomList() As GrilleBarBom, ByVal Settings As BillOfMaterials.GrilleSettings, ByVal GBArrList As List(Of GrilleBarBom), ByVal oGlass As WeltaRia.Glass) As List(Of GrilleBarBom)
+    Public Function ParseGrilleBars(ByVal ow As Window, ByRef GBBomList() As GrilleBarBom, ByVal Settings As BillOfMaterials.GrilleBOMSettings, ByVal GBArrList As List(Of GrilleBarBom), ByVal oGlass As WeltaRia.Glass) As List(Of GrilleBarBom)
         Dim j As Integer
         Dim GrilleBarStretchType As GrilleBarTypes '0 = Horizontal GrilleBarTypes.Horizonal or 1 = Vertical GrilleBarTypes.Vertical
         Dim NewGBBom As GrilleBarBom = New GrilleBarBom

@@ -8,7 +8,7 @@ Imports WeltaRia.Window
 Imports System.Math
 
 Partial Public Class BrickmouldDimensionCalculator
-    Inherits WeltaRia.GeneratedScript_TransformLogic
+    Inherits GeneratedScript_TransformLogic
 
 #Region "Qustion Group Constants"
 #End Region

@@ -9,7 +9,7 @@ Imports WeltaRia.TransformationEngine
 Imports WeltaRia.User
 Imports WeltaRia.WindowClassLibrary
 Partial Public Class BrickmouldDimensionCalculator
-    Inherits ClassLibrary.GeneratedScript_TransformLogic
+    Inherits GeneratedScript_TransformLogic
 
     Private Sub SetBrickmouldDimension_entranceDoor_performQAAdjustments(ByVal ow As Window, ByVal SelectedBM As BrickMouldEnum, _
                                                             ByVal ConfigurationDimensions As PointF)

@@ -3,7 +3,7 @@ Imports WeltaRia
 Imports ZALDETIA.CommonLibrary
 
 Partial Public Class BrickmouldDimensionCalculator
-    Inherits Global.WeltaRia.GeneratedScript_TransformLogic
+    Inherits GeneratedScript_TransformLogic
 
     Private bByPassPerformanceFiltering As Boolean = True
 

@@ -76,9 +76,9 @@ Public Class Diamond
         Else : nFrameVerticalPitchOffset = 0.0
         End If
 
-        Dim oGlass As WeltaRia.Parametrics.Glass
+        Dim oGlass As WeltaRia.Glass
         If bMasterFirst Then
-            oGlass = New WeltaRia.Parametrics.Glass
+            oGlass = New WeltaRia.Glass
         Else
             oGlass = glass.Item(0)
         End If

@@ -16,7 +16,7 @@ Partial Public Class GP15
         Dim arrCL As CompSegment
         Dim PitchA As Single
         Dim RadiusA As Single
-        Dim DOSegs As GlassPlusPlus.SegmentList
+        Dim DOSegs As SegmentList
         Dim OAStartY As Single
         Dim OAHeight2 As Single
 

@@ -3,7 +3,7 @@ Imports ZALDETIA.ComponentLibrary
 Imports ZALDETIA.DrawingTool.LineCalcs
 Imports System.Runtime.InteropServices
 Partial Public Class GP15
-    Inherits WeltaRia.GrillePattern.clsGrillePattern
+    Inherits clsGrillePattern
 #Region "Dimension Assignment Procedures"
 
 
@@ -179,7 +179,7 @@ Bypass:
                 Case WindowTypes.Tri_Trapezoid
                     dPerHigh = window.Dimensions("Frame Short Side").Value
                 Case WindowTypes.Semi_Arch
-                    If window.WindowType = ZALDETIA.Window.Window.WindowTypes.Single_Window Then
+                    If window.WindowType = WindowTypes.Single_Window Then
                         ' This is the opening start plus the height left under the arch. For
                         ' example, DOHeight 40 and Width 30 give DOStartY + 25.
                         dPerHigh = oGlass.DOStartY + (oGlass.DOHeight - (oGlass.Width / 2)) '- orient the bottom line
@@ -308,7 +308,7 @@ Bypass:
                             End If
                     End Select
                     'perimeter is just like having an extra radius bar
-                    If window.WindowType = ZALDETIA.Window.Window.WindowTypes.Single_Window Then
+                    If window.WindowType = WindowTypes.Single_Window Then
                         If oGlass.Questions("Additional Rectangle Options") IsNot Nothing Then
                             If oGlass.Questions("Additional Rectangle Options").Visible AndAlso
                             InStr(oGlass.Questions("Additional Rectangle Options").CurrentStringValue, "Perim") > 0 Then
@@ -334,7 +334,7 @@ Bypass:
                                 If Not oGlass.Questions("Number of Radius Bars").Answers(1) Is Nothing Then
                                     oGlass.Questions("Number of Radius Bars").Answers(1).Visible = True
                                 End If
-                                If window.WindowType = ZALDETIA.Window.Window.WindowTypes.Single_Window Then
+                                If window.WindowType = WindowTypes.Single_Window Then
                                     If oGlass.Questions("Additional Rectangle Options") IsNot Nothing Then
                                         If oGlass.Questions("Additional Rectangle Options").Visible _
                                         AndAlso InStr(oGlass.Questions("Additional Rectangle Options").CurrentStringValue, "Perim") > 0 Then
@@ -480,7 +480,7 @@ Bypass:
                 oQuestion.Visible = False
                 ' On Four_Arch with the spoke configuration setting, 4 or 8 spokes show only
                 ' Normal. Other spoke counts offer only the major and minor axis starts.
-                If window.WindowType = ZALDETIA.Window.Window.WindowTypes.Four_Arch And oJoinery.OvalSpokes = OvalSpokeOrientation.UseSpokeConfigurationQuestion Then
+                If window.WindowType = WindowTypes.Four_Arch And oJoinery.OvalSpokes = OvalSpokeOrientation.UseSpokeConfigurationQuestion Then
                     oQuestion.HideAllAnswers()
                     If (oQuestion.Answers("Start At Major Axis") IsNot Nothing And
                      oQuestion.Answers("Start At Minor Axis") IsNot Nothing) Then
@@ -527,7 +527,7 @@ Bypass:
                                     oAnswer.Visible = False
                                     If IsNumeric(sParts(0)) AndAlso UBound(sParts) = oGlass.Questions("Number of Radius Bars").CurrentFloatValue Then
                                         Select Case window.WindowType
-                                            Case ZALDETIA.Window.Window.WindowTypes.Four_Arch, ZALDETIA.Window.Window.WindowTypes.Quad_Diamond
+                                            Case WindowTypes.Four_Arch, WindowTypes.Quad_Diamond
                                                 ' Continue For leaves the answer hidden when the
                                                 ' first number is not the current spoke count.
                                                 If Not CSng(sParts(0)) = oGlass.Questions("Number of Spokes").CurrentFloatValue Then Continue For
@@ -658,7 +658,7 @@ Bypass:
             End If
 
             'if there is a perimeter radius bar there can be no even number of spokes
-            If window.WindowType = ZALDETIA.Window.Window.WindowTypes.Single_Window Then
+            If window.WindowType = WindowTypes.Single_Window Then
                 If oGlass.Questions("Additional Rectangle Options") IsNot Nothing Then
                     If oGlass.Questions("Additional Rectangle Options").Visible AndAlso
                     oGlass.Questions("Additional Rectangle Options").CurrentStringValue = "w/ Spokes Ending at a Perimeter Radius Bar" Then
@@ -733,7 +733,7 @@ Bypass:
             Dim iCount As Integer
             ' Answers are counted only when multiple radii are valid. Otherwise the count stays 0
             ' and the question is hidden.
-            If oJoinery.solidhubSettings.MultiRadiusValid() Then
+            If oJoinery.solidhubSettings.MultiRadiusValid Then
                 For Each oAnswer As Answer In oQuestion.Answers
                     If oAnswer.FloatValue <= 0 Then
                         oAnswer.Visible = False

@@ -370,7 +370,7 @@ Partial Public Class GP15
                             ' top of 60, a top bar at 36 and a bar of 0.75 give 23.625 / 12 =
                             ' 1.97, rounded to 2.
                             DifferenceInOpening = PreviousStart + DLOPosition - (PrevEndYBars + Grilleapp.BarThickness / 2)
-                            CurrentDivs = CommonLibrary.GeneralMath.Round(DifferenceInOpening / CurrentHorDiv, 0, CommonLibrary.GeneralMath.RoundDirection.Nearest)
+                            CurrentDivs = ZALDETIA.CommonLibrary.GeneralMath.Round(DifferenceInOpening / CurrentHorDiv, 0, ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.Nearest)
                             Select Case oGlass.GlassShape
                                 Case WindowTypes.ZFrameSingleShield
                                     ' For ZFrameSingleShield the run ends at the springline bar
@@ -490,7 +490,7 @@ Partial Public Class GP15
                         CurrentDivs = DifferenceInOpening / CurrentHorDiv
                         CurrentDivs = Round_CutOff(CurrentDivs, 0.75)
                     Else
-                        CurrentDivs = CommonLibrary.GeneralMath.Round(DifferenceInOpening / CurrentHorDiv, 0, CommonLibrary.GeneralMath.RoundDirection.Nearest)
+                        CurrentDivs = ZALDETIA.CommonLibrary.GeneralMath.Round(DifferenceInOpening / CurrentHorDiv, 0, ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.Nearest)
                     End If
                     Select Case oGlass.GlassShape
                         Case WindowTypes.ZFrameSingleShield

@@ -500,7 +500,7 @@ Partial Public Class GP15
             Dim returnGBL As New GrilleBarList
             Dim GB As GrilleBar
             For i As Integer = 0 To UBound(tempSingles)
-                GB = New GrilleBar(Common.GrilleBarTypes.None)
+                GB = New GrilleBar(GrilleBarTypes.None)
                 GB.DrawStartX = tempSingles(i)
                 GB.DrawEndX = tempSingles(i)
                 returnGBL.Add(GB)

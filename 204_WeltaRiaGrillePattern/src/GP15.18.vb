@@ -22,9 +22,9 @@ Partial Public Class GP15
         Dim oInteriorGlass As GrilleBar
         Dim q As GrilleBar
         Dim iSegments As Integer
-        Dim oSegment As GrillePattern.ISegment
+        Dim oSegment As ISegment
         Dim oRadiusSegment As RadiusSegment
-        Dim oSegmentList As GrillePattern.SegmentList
+        Dim oSegmentList As SegmentList
 
         ' With a positive internal thickness, the glass is asked for both widths at once, so the
         ' result also carries internal segments.
@@ -89,7 +89,7 @@ Partial Public Class GP15
                 End If
                 If oSegmentList IsNot Nothing Then
                     For Each oSegment In oSegmentList
-                        If oSegment.SegmentType = GrillePattern.SegmentTypes.RadiusSegment Then
+                        If oSegment.SegmentType = SegmentTypes.RadiusSegment Then
                             oRadiusSegment = oSegment
                             ' cant figure out why endAngle was  6.2814399779275918 when EndAngle should be  6.281439977927592
                             If oRadiusSegment.EndAngle >= 6.281439977927592 Then

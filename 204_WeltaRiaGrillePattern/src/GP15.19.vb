@@ -190,7 +190,7 @@ Partial Public Class GP15
 					
 					' Theta is the direction from the arc centre to the joint, and it decides
 					' which side of the radius the tangent lies on.
-					Theta = clsGrillePattern.GetAngle(CDbl(aRadSeg(0).CenterX), CDbl(aRadSeg(0).CenterY), CDbl(aSeg(0).EndX), CDbl(aSeg(0).EndY))
+					Theta = GetAngle(CDbl(aRadSeg(0).CenterX), CDbl(aRadSeg(0).CenterY), CDbl(aSeg(0).EndX), CDbl(aSeg(0).EndY))
 					If Theta > System.Math.PI / 2 Then
 						Angle = System.Math.PI / 2 + Angle
 					Else
@@ -200,7 +200,7 @@ Partial Public Class GP15
 					LengthB = System.Math.Sqrt(System.Math.Pow(aRadSeg(0).CenterX - aSeg(0).StartX, 2) + System.Math.Pow(aRadSeg(0).CenterY - aSeg(0).StartY, 2))
 					LengthC = System.Math.Sqrt(System.Math.Pow(aRadSeg(0).CenterX - aSeg(0).EndX, 2) + System.Math.Pow(aRadSeg(0).CenterY - aSeg(0).EndY, 2))
 					Angle = System.Math.Acos((System.Math.Pow(LengthA, 2) + System.Math.Pow(LengthB, 2) - System.Math.Pow(LengthC, 2)) / (2 * LengthA * LengthB))
-					Theta = clsGrillePattern.GetAngle(CDbl(aRadSeg(0).CenterX), CDbl(aRadSeg(0).CenterY), CDbl(aSeg(0).StartX), CDbl(aSeg(0).StartY))
+					Theta = GetAngle(CDbl(aRadSeg(0).CenterX), CDbl(aRadSeg(0).CenterY), CDbl(aSeg(0).StartX), CDbl(aSeg(0).StartY))
 					If Theta > System.Math.PI / 2 Then
 						Angle = System.Math.PI / 2 - Angle
 					Else
@@ -241,7 +241,7 @@ Partial Public Class GP15
 			'only calculate the radius starting angle for the radius segment
 			If oCompSeg.Seg.SegmentType = SegmentTypes.RadType Then
 				'calculate the radius angle
-				RadiusStartAngle = clsGrillePattern.GetAngle(oCompSeg.RadSeg.CenterX, oCompSeg.RadSeg.CenterY, ConnectionLoc.X, ConnectionLoc.Y)
+				RadiusStartAngle = GetAngle(oCompSeg.RadSeg.CenterX, oCompSeg.RadSeg.CenterY, ConnectionLoc.X, ConnectionLoc.Y)
 				oCompSeg.RadiusEndAngle = RadiusStartAngle
 			End If
 			
@@ -258,7 +258,7 @@ Partial Public Class GP15
 			'only calculate the radius ending angle for the radius segment
 			If oCompSeg.Seg.SegmentType = SegmentTypes.RadType Then
 				'calculate the radius angle
-				RadiusEndAngle = clsGrillePattern.GetAngle(oCompSeg.RadSeg.CenterX, oCompSeg.RadSeg.CenterY, ConnectionLoc.X, ConnectionLoc.Y)
+				RadiusEndAngle = GetAngle(oCompSeg.RadSeg.CenterX, oCompSeg.RadSeg.CenterY, ConnectionLoc.X, ConnectionLoc.Y)
 				oCompSeg.RadiusStartAngle = RadiusEndAngle
 				
 				'calculate the radius sweep (angular length)
@@ -293,12 +293,12 @@ Partial Public Class GP15
 				' direction. For example, 10 units with a 0 difference gives 10. If the offset end
 				' points come out reversed, the difference is π and cos gives −1, so the length is
 				' negative and the zero-length filter below drops the piece.
-				Angle = clsGrillePattern.GetAngle(oCompSeg.LineSeg)
+				Angle = GetAngle(oCompSeg.LineSeg)
 				
 				HypotenuseLength = System.Math.Sqrt(System.Math.Pow(oCompSeg.EndPoint.X - oCompSeg.StartPoint.X, 2) + System.Math.Pow(oCompSeg.EndPoint.Y - oCompSeg.StartPoint.Y, 2))
 				
 				' find the angle of the segment
-				CenterAngle = Math.Abs(clsGrillePattern.GetAngle(oCompSeg.StartPoint.X, oCompSeg.StartPoint.Y, oCompSeg.EndPoint.X, oCompSeg.EndPoint.Y) - Angle)
+				CenterAngle = Math.Abs(GetAngle(oCompSeg.StartPoint.X, oCompSeg.StartPoint.Y, oCompSeg.EndPoint.X, oCompSeg.EndPoint.Y) - Angle)
 				
 				' calculate the length of the segment using the angle
 				oCompSeg.CompLength = HypotenuseLength * System.Math.Cos(CenterAngle)

@@ -109,7 +109,7 @@ Partial Public Class GP15
 
                     'First set the standards, these are the values that are calculated from the Grille Def
                     If oGlass.Questions("Grille Division Type").CurrentStringValue <> "None" Then
-                        ApplySunburstPattern(oGlass)
+                        SetStandards(oGlass)
                     End If
 
                     'Now we need to check if the lite size is less than the standard, if it is it's not
@@ -732,8 +732,8 @@ Partial Public Class GP15
             ' The arc center lies one radius below the bar's top point, which is DrawStarty +
             ' BarHeight.
             CenterY = DrawStarty + BarHeight - fltR
-            arc1 = New DorroTo.RenderControl.Primes.DrawArc(oGlass.DOStartX + (oGlass.DOWidth / 2) - BarWidth / 2, DrawStarty, fltDistance, 0, 359.99, 0, Drawing.Color.Black, CType(0, Short))
-            arc2 = New DorroTo.RenderControl.Primes.DrawArc(CSng(CenterX), CSng(CenterY), CSng(fltR2), 0, 359.99, 0, Drawing.Color.Black, CType(0, Short))
+            arc1 = New DorroTo.RenderControl.Primes.DrawArc(oGlass.DOStartX + (oGlass.DOWidth / 2) - BarWidth / 2, DrawStarty, fltDistance, 0, 359.99F, 0, Drawing.Color.Black, CType(0, Short))
+            arc2 = New DorroTo.RenderControl.Primes.DrawArc(CSng(CenterX), CSng(CenterY), CSng(fltR2), 0, 359.99F, 0, Drawing.Color.Black, CType(0, Short))
 
             DorroTo.RenderControl.Primes.PrimeHelper.DoTheyIntersect(arc1, arc2, pnt0, pnt1, CSng(fltAC))
             dist = ZALDETIA.CommonLibrary.Geometry.Distance(pnt0, New Drawing.PointF(oGlass.DOStartX + (oGlass.DOWidth / 2), DrawStarty))

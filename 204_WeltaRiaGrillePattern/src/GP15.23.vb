@@ -593,17 +593,17 @@ Partial Public Class GP15
         ' Arch-family shapes space spokes by equal arc length, and every other shape falls to
         ' equal angles.
         Select Case ShapeType
-            Case ZALDETIA.Window.WindowTypes.EArch
+            Case WindowTypes.EArch
                 DirectionInfo.SpokeAngleType = SpokeAngleType.EqualArchLengths
-            Case ZALDETIA.Window.WindowTypes.eGeorgianArchDrawing
+            Case WindowTypes.eGeorgianArchDrawing
                 DirectionInfo.SpokeAngleType = SpokeAngleType.EqualArchLengths
-            Case ZALDETIA.Window.WindowTypes.EGothic
+            Case WindowTypes.EGothic
                 DirectionInfo.SpokeAngleType = SpokeAngleType.EqualArchLengths
-            Case ZALDETIA.Window.WindowTypes.EGrilleDrawing
+            Case WindowTypes.EGrilleDrawing
                 DirectionInfo.SpokeAngleType = SpokeAngleType.EqualArchLengths
-            Case ZALDETIA.Window.WindowTypes.EQuarterArchDrawing
+            Case WindowTypes.EQuarterArchDrawing
                 DirectionInfo.SpokeAngleType = SpokeAngleType.EqualArchLengths
-            Case ZALDETIA.Window.WindowTypes.EEllipticalArchDrawing
+            Case WindowTypes.EEllipticalArchDrawing
                 DirectionInfo.SpokeAngleType = SpokeAngleType.EqualArchLengths
             Case Else
                 DirectionInfo.SpokeAngleType = SpokeAngleType.EqualAngle
@@ -651,7 +651,7 @@ Partial Public Class GP15
         ' Without a library object nothing is asked, and the function ends without a Return,
         ' yielding False, the Boolean default.
         If Not IsNothing(LibraryObject) Then
-            Return CBool(LibraryObject.RunFunction("GetGrillePatternStandardNum", Me, glass.IndexOf(oGlass)))
+            Return CBool(LibraryObject.RunFunction("GetGrillePatternStandardNum", New Object() {Me, glass.IndexOf(oGlass)}))
         End If
     End Function
 

@@ -58,7 +58,7 @@ Partial Public Class GP15
         GetNumberCSQuestionsVisibleWideHigh(oGlass, iNumberCSQsXBars, iNumberCSQsYBars)
 
         ' This checks the window's type, not the glass shape read above.
-        If window.WindowType = enumWindowTypes.Rectangle Then
+        If window.WindowType = WindowTypes.Rectangle Then
             If oGlass.Questions("Additional Rectangle Options") IsNot Nothing Then
                 If oGlass.Questions("Additional Rectangle Options").Visible Then
                     If InStr(oGlass.Questions("Additional Rectangle Options").CurrentStringValue, "Perim") > 0 Then
@@ -73,24 +73,24 @@ Partial Public Class GP15
             End If
         End If
         Select Case WindowType
-            Case enumWindowTypes.OneByOneDIMond, enumWindowTypes.FourSidePrairie, _
-                 enumWindowTypes.Prairie, enumWindowTypes.Trapezoid, _
-                 enumWindowTypes.Octagon, enumWindowTypes.SemiCircle, _
-                 enumWindowTypes.Rectangle
+            Case WindowTypes.OneByOneDIMond, WindowTypes.FourSidePrairie, _
+                 WindowTypes.Prairie, WindowTypes.Trapezoid, _
+                 WindowTypes.Octagon, WindowTypes.SemiCircle, _
+                 WindowTypes.Rectangle
 
-            Case enumWindowTypes.Gothic, enumWindowTypes.Radius, enumWindowTypes.Circle, _
-                enumWindowTypes.Elliptic
-                If WindowType = enumWindowTypes.Radius Or WindowType = enumWindowTypes.Gothic Then
+            Case WindowTypes.Gothic, WindowTypes.Radius, WindowTypes.Circle, _
+                WindowTypes.Elliptic
+                If WindowType = WindowTypes.Radius Or WindowType = WindowTypes.Gothic Then
                     ' One more than the radius bars entered. Example: 2 radius bars give 3.
                     iNumberArchedBars = CInt(oGlass.Questions("Number of Radius Bars").CurrentFloatValue) + 1
-                ElseIf WindowType = enumWindowTypes.Circle Then
+                ElseIf WindowType = WindowTypes.Circle Then
                     'Nothing for now
                 End If
 
-            Case enumWindowTypes.TriangleLeft, enumWindowTypes.TriangleRight, enumWindowTypes.Pentagon
+            Case WindowTypes.TriangleLeft, WindowTypes.TriangleRight, WindowTypes.Pentagon
 
-            Case enumWindowTypes.GothicHalfLeft, enumWindowTypes.RadiusHalfLeft, enumWindowTypes.GothicHalfRight, _
-                 enumWindowTypes.RadiusHalfRight, enumWindowTypes.CircleHalf
+            Case WindowTypes.GothicHalfLeft, WindowTypes.RadiusHalfLeft, WindowTypes.GothicHalfRight, _
+                 WindowTypes.RadiusHalfRight, WindowTypes.CircleHalf
                 iNumberArchedBars = 1
                 For i = 1 To iNumberXLites - 1
                     ' Half shapes start with one arched bar and add one for each vertical bar
@@ -116,7 +116,7 @@ Partial Public Class GP15
         '*** Calculate Bars (Vertical)
         ReDim BarXCoords(0 To iNumberXLites - 2)
         '*** If there are bars (vertical) stretching the entire height of the window
-        If oGlass.Questions("Lower Rectangle Pattern").CurrentStringValue = "Yes" And WindowType <> enumWindowTypes.Circle Then
+        If oGlass.Questions("Lower Rectangle Pattern").CurrentStringValue = "Yes" And WindowType <> WindowTypes.Circle Then
             If Not iNumberYLites - 1 < 0 Then
                 ReDim BarYCoords(0 To iNumberYLites - 1)
             End If
@@ -133,7 +133,7 @@ Partial Public Class GP15
             ' Below two arched bars, only Radius and Gothic keep their count, because the
             ' horizontal question numbers below add it to iNumberYLites. Every other shape uses 0
             ' from here on.
-            If WindowType = enumWindowTypes.Radius Or WindowType = enumWindowTypes.Gothic Then
+            If WindowType = WindowTypes.Radius Or WindowType = WindowTypes.Gothic Then
             Else
                 iNumberArchedBars = 0
             End If
@@ -243,9 +243,9 @@ Partial Public Class GP15
 
                         '*** Set the end bars first (for symmetrical windows), then go further into window
                         Select Case WindowType
-                            Case enumWindowTypes.OneByOneDIMond, enumWindowTypes.FourSidePrairie, _
-                                enumWindowTypes.Prairie, enumWindowTypes.Trapezoid, _
-                                enumWindowTypes.Octagon, enumWindowTypes.SemiCircle
+                            Case WindowTypes.OneByOneDIMond, WindowTypes.FourSidePrairie, _
+                                WindowTypes.Prairie, WindowTypes.Trapezoid, _
+                                WindowTypes.Octagon, WindowTypes.SemiCircle
                                 ' The number of pairs comes from "Number of Radius Bars", not from
                                 ' the array size.
                                 For i = 1 To oGlass.Questions("Number of Radius Bars").CurrentFloatValue
@@ -259,12 +259,12 @@ Partial Public Class GP15
                                     BarXCoords(UBound(BarXCoords) - (i - 1)) = window.StartX + window.Width / 2 + (oGlass.Questions("Vertical Specify " & i).CurrentFloatValue - fXSpecifyOffset) / 2
                                     BarXCoords(UBound(BarXCoords) - (i - 1)) -= window.StartX
                                 Next
-                            Case enumWindowTypes.Circle, enumWindowTypes.Radius
+                            Case WindowTypes.Circle, WindowTypes.Radius
                                 GetNumberLitesWideHigh(oGlass, dUBoundUpper, dUBoundLower)
                                 Select Case WindowType
-                                    Case enumWindowTypes.OneByOneDIMond, enumWindowTypes.FourSidePrairie, enumWindowTypes.Prairie, _
-                                         enumWindowTypes.Trapezoid, enumWindowTypes.Octagon, enumWindowTypes.SemiCircle, _
-                                         enumWindowTypes.Circle, enumWindowTypes.Radius, enumWindowTypes.Gothic
+                                    Case WindowTypes.OneByOneDIMond, WindowTypes.FourSidePrairie, WindowTypes.Prairie, _
+                                         WindowTypes.Trapezoid, WindowTypes.Octagon, WindowTypes.SemiCircle, _
+                                         WindowTypes.Circle, WindowTypes.Radius, WindowTypes.Gothic
 
                                         ' dUBoundUpper holds lites wide, so the bar count is
                                         ' dUBoundUpper - 1. An odd bar count leaves the middle bar
@@ -275,7 +275,7 @@ Partial Public Class GP15
                                         Else
                                             iNumberXBars = CInt((dUBoundUpper - 1) / 2)
                                         End If
-                                    Case enumWindowTypes.GothicHalfLeft
+                                    Case WindowTypes.GothicHalfLeft
                                         iNumberXBars = dUBoundUpper - 1
                                 End Select
                                 For i = 1 To iNumberXBars
@@ -376,7 +376,7 @@ Partial Public Class GP15
             End If
         End If
         '*/**/*TEST/**/*\*
-        If WindowType = enumWindowTypes.Radius Or WindowType = enumWindowTypes.Gothic Then
+        If WindowType = WindowTypes.Radius Or WindowType = WindowTypes.Gothic Then
             ' For Radius and Gothic, the lower array is kept while the arch still has changes. It
             ' is dropped only when neither part changed. Other shapes drop it on the lower check
             ' alone.

@@ -48,15 +48,15 @@ Partial Public Class GP15
 
 		Dim bContinuousSpecify As Boolean
 		Select Case sWindowType
-			Case wtSquare, wtArchTopRctPTQT, wtArchQuarterRegularRectangleR, wtArchTopPtr, wtArchBottomPtr, wtCircleCornerPtr, wtCircleCornerQtr, wtElipticalTopPtr, wtCirclePtr, wtCircleQtr, wtEllipticalBottomQtr
+			Case WindowTypes.wtSquare, WindowTypes.wtArchTopRctPTQT, WindowTypes.wtArchQuarterRegularRectangleR, WindowTypes.wtArchTopPtr, WindowTypes.wtArchBottomPtr, WindowTypes.wtCircleCornerPtr, WindowTypes.wtCircleCornerQtr, WindowTypes.wtElipticalTopPtr, WindowTypes.wtCirclePtr, WindowTypes.wtCircleQtr, WindowTypes.wtEllipticalBottomQtr
 				bContinuousSpecify = True
 		End Select
 
 		Dim bHorizontalGrilleFeature As Boolean = False
 		Select Case sWindowType
-			Case wtArchQuarterRegularRectangleR
+			Case WindowTypes.wtArchQuarterRegularRectangleR
 
-			Case wtDoorTopArchPTQT, wtEllipticalBottomQtr
+			Case WindowTypes.wtDoorTopArchPTQT, WindowTypes.wtEllipticalBottomQtr
 				bHorizontalGrilleFeature = True
 		End Select
 
@@ -71,9 +71,9 @@ Partial Public Class GP15
 		dOSGrilleBottom = dOSGrilleTop
 		dOSGrilleWidth = dOSGrilleHeight
 		Select Case sWindowType
-			Case wtArchQuarterRegularRectangleR
+			Case WindowTypes.wtArchQuarterRegularRectangleR
 				' * * * Vertical remains the same  ---------------------------------------------------------------------------------
-			Case wtDoorTopArchPTQT, wtEllipticalBottomQtr
+			Case WindowTypes.wtDoorTopArchPTQT, WindowTypes.wtEllipticalBottomQtr
 				' For these shapes the height runs from the grille top to the frame short
 				' side, plus the springline offset. It loses half a bar when sizes refer to
 				' the daylight opening.
@@ -99,7 +99,7 @@ Partial Public Class GP15
 
 		GetNumberLitesWideHigh(oGlass, iNumHorzLites, iNumLiteUsed)
 
-		If Window.WindowType = wt1Rect Then
+		If Window.WindowType = WindowTypes.wt1Rect Then
 			If Not oGlass.Questions.Item("Additional Rectangle Options") Is Nothing Then
 				If oGlass.Questions.Item("Additional Rectangle Options").Visible = True Then
 					If InStr(oGlass.Questions.Item("Additional Rectangle Options").CurrentStringValue, "Perim") > 0 Then
@@ -113,7 +113,7 @@ Partial Public Class GP15
 		End If
 
 		Select Case sWindowType
-			Case wtDoorTopArchPTQT
+			Case WindowTypes.wtDoorTopArchPTQT
 				If JoineryInfo.PatternTypeInfo = PatternType.Ladder Then
 					iNumRadiusBars = 1
 				Else
@@ -135,7 +135,7 @@ Partial Public Class GP15
 				' below.
 				iNumLiteUsed = iNumLiteUsed - (iNumRadiusBars + 1)
 
-			Case wtArchQuarterRegularRectangleR
+			Case WindowTypes.wtArchQuarterRegularRectangleR
 		End Select
 
 		If JoineryInfo.PatternTypeInfo = PatternType.Prairie Then
@@ -154,7 +154,7 @@ Partial Public Class GP15
 					oGlass.Questions.Item("Number of Radius Bars").CurrentAnswer = oGlass.Questions.Item("Number of Radius Bars").Answers.Item("1")
 					oGlass.Questions("Springline Type").CurrentAnswer = oGlass.Questions.Item("Springline Type").Answers.Item("Ladder Bar")
 					Select Case sWindowType
-						Case wtCirclePtr
+						Case WindowTypes.wtCirclePtr
 						Case Else
 							oGlass.Questions.Item("Number of Spokes").CurrentAnswer = oGlass.Questions.Item("Number of Spokes").Answers.Item("1")
 					End Select
@@ -198,7 +198,7 @@ Partial Public Class GP15
 					End If
 
 					Select Case sWindowType
-						Case wtCirclePtr
+						Case WindowTypes.wtCirclePtr
 							lInc = 1
 							oGlass.Questions.Item("Vertical Specify " & lInc).CurrentFloatValue = dVertBarLeft
 							oGlass.Questions.Item("Vertical Changed " & lInc).CurrentStringValue = "True"
@@ -340,7 +340,7 @@ Partial Public Class GP15
 		sSpecifyDirection = GetSpecifyDirection(oGlass)
 
 		Select Case sWindowType
-			Case wtArchTopRctPTQT
+			Case WindowTypes.wtArchTopRctPTQT
 				If sSpecifyDivision = "Hub(s) Width" Or sSpecifyDivision = "Outside to Outside" Then
 					iNumHorzLites = CInt(oGlass.Questions.Item("Number of Radius Bars").CurrentFloatValue)
 				End If
@@ -457,9 +457,9 @@ Partial Public Class GP15
 				ElseIf InStr(oChangedQ.BackendName, "Bring") > 0 Then
 
 					Select Case sWindowType
-						Case wtArchWide, _
-						 wtArchBottomQtr, _
-						 wtEllipticalTopQtr
+						Case WindowTypes.wtArchWide, _
+						 WindowTypes.wtArchBottomQtr, _
+						 WindowTypes.wtEllipticalTopQtr
 
 							bClearVerticalSpecify = True
 					End Select
@@ -467,14 +467,14 @@ Partial Public Class GP15
 				ElseIf oChangedQ.BackendName = "Number of Radius Bars" Then
 
 					Select Case sWindowType
-						Case wtArchTopRctPTQT, wtArchWide, wtArchBottomPtr, wtArchBottomQtr, _
-						 wtCircleCornerPtr, wtCircleCornerQtr, wtEllipticalTopQtr, wtCirclePtr, _
-						 wtCircleQtr
+						Case WindowTypes.wtArchTopRctPTQT, WindowTypes.wtArchWide, WindowTypes.wtArchBottomPtr, WindowTypes.wtArchBottomQtr, _
+						 WindowTypes.wtCircleCornerPtr, WindowTypes.wtCircleCornerQtr, WindowTypes.wtEllipticalTopQtr, WindowTypes.wtCirclePtr, _
+						 WindowTypes.wtCircleQtr
 
 							bClearVerticalSpecify = True
 							Exit Select
-						Case wtArchQuarterRegularRectangleR, wtDoorTopArchPTQT, wtArchTopPtr, wtArchTopQtr, _
-						 wtElipticalTopPtr, wtElipticalBottomPtr, wtEllipticalBottomQtr
+						Case WindowTypes.wtArchQuarterRegularRectangleR, WindowTypes.wtDoorTopArchPTQT, WindowTypes.wtArchTopPtr, WindowTypes.wtArchTopQtr, _
+						 WindowTypes.wtElipticalTopPtr, WindowTypes.wtElipticalBottomPtr, WindowTypes.wtEllipticalBottomQtr
 
 							If oGlass.Questions.Item("Lower Rectangle Pattern").CurrentStringValue = "No" Then
 								bClearVerticalSpecify = True
@@ -539,7 +539,7 @@ Partial Public Class GP15
 
 
 				Select Case sWindowType
-					Case wtDoorTopArchPTQT
+					Case WindowTypes.wtDoorTopArchPTQT
 						' A width change on this shape unmarks the last iNumRadiusBars+1 rows.
 						For lInc = UBound(Horizontal) - iNumRadiusBars To UBound(Horizontal)
 							Horizontal(lInc) = "False"
@@ -839,7 +839,7 @@ Partial Public Class GP15
 					lBarToBar = (dFGrilleRight - (lfBar * (iNumHorzLites - 1))) / iNumHorzLites
 
 					Select Case sWindowType
-						Case wtArchQuarterRegularRectangleR
+						Case WindowTypes.wtArchQuarterRegularRectangleR
 
 							' Entries step by two spaces plus one bar. An even count starts
 							' one step in, an odd count half a step. Example: space 5, bar 1
@@ -886,8 +886,8 @@ Partial Public Class GP15
 
 			Case "Daylight Opening", "Daylight Opening (Left to Right, Top to Bottom)", "CL Coordinates from OS Glass (Continuous)", "CL Coordinates from OS Unit (Continuous)"
 				bClearSpecifyEntries = False
-				' Horizontal spreading runs for every shape except wt1Rect.
-				If sWindowType <> wt1Rect Then
+				' Horizontal spreading runs for every shape except WindowTypes.wt1Rect.
+				If sWindowType <> WindowTypes.wt1Rect Then
 					bClearSpecifyEntries = True
 				End If
 				If bClearSpecifyEntries = False Then Exit Select

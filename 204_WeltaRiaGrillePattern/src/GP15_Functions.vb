@@ -29,7 +29,7 @@ Partial Public Class GP15
             oQ = New Question
             oQ.BackendName = "Standard"
             oQ.DisplayName = oQ.BackendName
-            oQ.QuestionType = Question.QuestionTypes.SingleSelectCombo
+            oQ.QuestionType = QuestionTypes.SingleSelectCombo
             oQ.Visible = False
 
             oA = New Answer
@@ -58,7 +58,7 @@ Partial Public Class GP15
                     oQ = New Question
                     oQ.BackendName = strDirection & " Specify " & jcount
                     oQ.DisplayName = strDirection & " Specify " & jcount
-                    oQ.QuestionType = Question.QuestionTypes.TextBox
+                    oQ.QuestionType = QuestionTypes.TextBox
                     oQ.Visible = False
                     Questions.Add(oQ)
                 End If
@@ -67,7 +67,7 @@ Partial Public Class GP15
                     oQ = New Question
                     oQ.BackendName = strDirection & " Changed " & jcount
                     oQ.DisplayName = strDirection & " Changed " & jcount
-                    oQ.QuestionType = Question.QuestionTypes.CheckBox
+                    oQ.QuestionType = QuestionTypes.CheckBox
                     oQ.Visible = False
                     Questions.Add(oQ)
                 End If
@@ -79,7 +79,7 @@ Partial Public Class GP15
             oQ = New Question
             oQ.BackendName = "Solid Hub Specify Width"
             oQ.DisplayName = "Solid Hub Specify Width"
-            oQ.QuestionType = Question.QuestionTypes.TextBox
+            oQ.QuestionType = QuestionTypes.TextBox
             oQ.Visible = False
             Questions.Add(oQ)
         End If
@@ -88,7 +88,7 @@ Partial Public Class GP15
             oQ = New Question
             oQ.BackendName = "Solid Hub Specify Height"
             oQ.DisplayName = "Solid Hub Specify Height"
-            oQ.QuestionType = Question.QuestionTypes.TextBox
+            oQ.QuestionType = QuestionTypes.TextBox
             oQ.Visible = False
             Questions.Add(oQ)
         End If
@@ -133,11 +133,11 @@ Partial Public Class GP15
                     ReDim Preserve sAnswers(UBound(sAnswers) + 1)
                     sQuestions(UBound(sQuestions)) = oQ.BackendName
                     Select Case oQ.QuestionType
-                        Case Question.QuestionTypes.TextBox
+                        Case QuestionTypes.TextBox
                             ' The float is stored as a string here. It is only written back if
                             ' IsNumeric accepts it, and then through CSng.
                             sAnswers(UBound(sAnswers)) = oQ.CurrentFloatValue
-                        Case Question.QuestionTypes.CheckBox
+                        Case QuestionTypes.CheckBox
                             sAnswers(UBound(sAnswers)) = oQ.CurrentStringValue
                         Case Else
                             ' A select question with no current answer leaves its slot empty,
@@ -162,11 +162,11 @@ Partial Public Class GP15
                     If Len(sQuestions(iCount)) > 0 And Len(sAnswers(iCount)) > 0 Then
                         If oG.Questions.Item(sQuestions(iCount)) IsNot Nothing Then
                             Select Case oG.Questions.Item(sQuestions(iCount)).QuestionType
-                                Case Question.QuestionTypes.TextBox
+                                Case QuestionTypes.TextBox
                                     If IsNumeric(sAnswers(iCount)) Then
                                         oG.Questions.Item(sQuestions(iCount)).CurrentFloatValue = CSng(sAnswers(iCount))
                                     End If
-                                Case Question.QuestionTypes.CheckBox
+                                Case QuestionTypes.CheckBox
                                     oG.Questions.Item(sQuestions(iCount)).CurrentStringValue = sAnswers(iCount)
                                 Case Else
                                     If oG.Questions.Item(sQuestions(iCount)).Answers.Count > 0 Then
@@ -196,7 +196,7 @@ Partial Public Class GP15
     ''' </summary>
     Private Sub ValidateCurrentAnswer(ByVal oQ As Question)
         Select Case oQ.QuestionType
-            Case Question.QuestionTypes.SingleSelectCombo, Question.QuestionTypes.SingleSelectRadio
+            Case QuestionTypes.SingleSelectCombo, QuestionTypes.SingleSelectRadio
                 If oQ.CurrentAnswer Is Nothing Then
                     For Each oA As Answer In oQ.Answers
                         If oA.Visible = True Then

@@ -74,7 +74,7 @@ Public Class Slider
         ' reused.
         bRecreateGlassList = False
         If (Me.glass Is Nothing) Then
-            Me.glass = New WeltaRia.Parametrics.GlassList
+            Me.glass = New WeltaRia.GlassList
             bRecreateGlassList = True
         Else
             If (Me.glass.Count > 0) Then

@@ -3,6 +3,7 @@ Imports System.Math
 Imports WeltaRia.Cores
 Imports WindowClassLibrary
 Imports DorroTo
+Imports RenderControl = DorroTo.RenderControl
 Imports DorroTo.RenderControl
 Imports DorroTo.RenderControl.Primes
 
@@ -274,7 +275,7 @@ Public Class QuadDoor
                 IDo_Glass.DOSegments.Clear()
 
                 'We'll make the glass into a rectangle for now
-                IDo_Glass.GlassShape = WeltaRia.Cores.WindowTypes.Rectangle
+                IDo_Glass.GlassShape = WeltaRia.WindowTypes.Rectangle
                 IDo_Glass.StartX = OpStartX(i)
                 IDo_Glass.StartY = OpStartY(i)
 
@@ -471,9 +472,9 @@ Public Class QuadDoor
                     End If
                     If GlassDim = "Half Round" Then
                         'The Half Round Case
-                        IDo_Glass.GlassShape = WeltaRia.Cores.WindowTypes.HalfRound
+                        IDo_Glass.GlassShape = WeltaRia.WindowTypes.HalfRound
                     Else
-                        IDo_Glass.GlassShape = WeltaRia.Cores.WindowTypes.Rectangle
+                        IDo_Glass.GlassShape = WeltaRia.WindowTypes.Rectangle
                     End If
                 Next
                 ' Position and size come from CalcCompLengths: the offset start of the first
@@ -483,7 +484,7 @@ Public Class QuadDoor
                 IDo_Glass.Width = StileRail(i - 1).oSegs(0).OAWidth
                 ' A half-round panel takes its height from the offset radius instead of the box.
                 ' PanelWidth 20 with prefit 0 gives 10.
-                If IDo_Glass.GlassShape = WeltaRia.Cores.WindowTypes.HalfRound Then
+                If IDo_Glass.GlassShape = WeltaRia.WindowTypes.HalfRound Then
                     IDo_Glass.Height = StileRail(i - 1).oSegs(0).OSRadius
                 Else
                     IDo_Glass.Height = StileRail(i - 1).oSegs(0).OAHeight
@@ -492,7 +493,7 @@ Public Class QuadDoor
                 IDo_Glass.DOStartY = StileRail(i - 1).oSegs(0).StartPoint.Y
                 IDo_Glass.DOWidth = StileRail(i - 1).oSegs(0).OAWidth
                 'The Half Round Case
-                If IDo_Glass.GlassShape = WeltaRia.Cores.WindowTypes.HalfRound Then
+                If IDo_Glass.GlassShape = WeltaRia.WindowTypes.HalfRound Then
                     IDo_Glass.DOHeight = StileRail(i - 1).oSegs(0).OSRadius
                 Else
                     IDo_Glass.DOHeight = StileRail(i - 1).oSegs(0).OAHeight

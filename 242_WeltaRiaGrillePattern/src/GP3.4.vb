@@ -29,7 +29,7 @@ Partial Public Class GP3
 
         ' The joinery minimum acts as a floor. The standard size is kept only when it is
         ' strictly larger, so a standard of 2.5 with a minimum of 3.0 gives every pane 3.0.
-        lBarToBarDO = JoineryI.MinDaylightOpening()
+        lBarToBarDO = JoineryI.MinDaylightOpening
 
         'GetStandardPrairieSize
         GetStandardPrairieSize(HorizontalSpacing, StdPrairie, BarToBarDO)
@@ -245,7 +245,7 @@ Partial Public Class GP3
                 ostglass.Questions = CType(Questions.Clone, QuestionList)
                 ' The window's type is copied to the pane only when the pane has no shape, so
                 ' an existing shape is kept.
-                If ostglass.GlassShape = ZALDETIA.Window.ClassLibrary.WindowTypes.EmptyType Then
+                If ostglass.GlassShape = WindowTypes.NotSet Then
                     ostglass.GlassShape = window.WindowType
                 End If
 
@@ -294,7 +294,7 @@ Partial Public Class GP3
     ''' Returns a position label for oglass among FullGlassList. It returns Nothing when oglass
     ''' is not in the list or when two panes overlap on both axes.
     ''' </summary>
-    Private Function GetGlassDescription(ByVal oglass As Glass, ByVal FullGlassList As GlassList, ByVal oWindow As ZALDETIA.Window.ClassLibrary.AWindow) As String
+    Private Function GetGlassDescription(ByVal oglass As Glass, ByVal FullGlassList As GlassList, ByVal oWindow As AWindow) As String
         Dim tempDescription As String
 
         ' One pane, or five or more, gets no label. The result is then Nothing, which callers

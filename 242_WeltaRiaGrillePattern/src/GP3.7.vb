@@ -787,7 +787,7 @@ Partial Public Class GP3
         ' Without a library object this does nothing, and the ByRef arguments keep what the
         ' caller passed.
         If Not IsNothing(LibraryObject) Then
-            LibraryObject.RunFunction("GetGrillePatternStandardNum", Me, -1)
+            LibraryObject.RunFunction("GetGrillePatternStandardNum", New Object() {Me, -1})
         End If
     End Sub
 

@@ -108,14 +108,14 @@ Public Class ImageRegion : Inherits Parametric
         If Not m_AL("Image Region 1 Image") Is Nothing Then
             ' The flag is set whenever the entry exists, even if its text is empty.
             sImage1 = FormatImageFileString(m_AL("Image Region 1 Image").sB, _
-                                            DataAccess.ConfiguratorImagesRelativePath)
+                                            LibraryObject.DataAccess.ConfiguratorImagesRelativePath)
             bImage1 = True
         End If
 
         Dim sImage2 As String = ""
         If Not m_AL("Image Region 2 Image") Is Nothing Then
             sImage2 = FormatImageFileString(m_AL("Image Region 2 Image").sB, _
-                                            DataAccess.ConfiguratorImagesRelativePath)
+                                            LibraryObject.DataAccess.ConfiguratorImagesRelativePath)
             bImage2 = True
         End If
 
@@ -123,14 +123,14 @@ Public Class ImageRegion : Inherits Parametric
         Dim sImage3 As String = ""
         If Not m_AL("Image Region 3 Image") Is Nothing Then
             sImage3 = FormatImageFileString(m_AL("Image Region 3 Image").sB, _
-                                            DataAccess.ConfiguratorImagesRelativePath)
+                                            LibraryObject.DataAccess.ConfiguratorImagesRelativePath)
             bImage3 = True
         End If
 
         Dim sImage4 As String = ""
         If Not m_AL("Image Region 4 Image") Is Nothing Then
             sImage4 = FormatImageFileString(m_AL("Image Region 4 Image").sB, _
-                                            DataAccess.ConfiguratorImagesRelativePath)
+                                            LibraryObject.DataAccess.ConfiguratorImagesRelativePath)
             bImage4 = True
         End If
 

@@ -4,15 +4,8 @@ using System.Diagnostics;
 using System.Drawing;
 using System.Drawing.Drawing2D;
 using System.Windows.Forms;
-using WeltaRia.Windows;
 using WeltaRia;
-using WeltaRia.Interface;
-using ZALDETIA.ArchitecturalLibrary;
-using ZALDETIA.ArchitecturalLibrary.Windows;
-using ZALDETIA.ArchitecturalLibrary.ClassStructures;
-using WeltaRia.Utility;
 using System.Runtime.InteropServices;
-using WeltaRia.PGBInterface;
 namespace WeltaRia.GrillePattern
 {
 	public partial class GP10 : clsGrillePattern
@@ -562,10 +555,10 @@ namespace WeltaRia.GrillePattern
 			// Custom specify is turned on for every glass, whatever the window type.
 			JoineryI.CustomSpecifyValid = true;
 
-			WeltaRia.Windows.Glass oGlass1;
+			Glass oGlass1;
 			// Walks every glass in the window, not just the glass passed in, so each call changes
 			// the question answers on all of them.
-			foreach (WeltaRia.Windows.Glass oGlass1_loopVariable in (ArrayList)glass)
+			foreach (Glass oGlass1_loopVariable in (ArrayList)glass)
 			{
                 oGlass1 = oGlass1_loopVariable;
                 // Hides the "0" answer of "Number of Radius Bars" on each glass, so at least one

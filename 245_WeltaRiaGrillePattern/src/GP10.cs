@@ -11,6 +11,9 @@ namespace WeltaRia.GrillePattern
 	public partial class GP10 : clsGrillePattern
 	{
 
+		// Set once the question set is built; cleared when a pane has lost its questions.
+		private bool m_Validate_Questions_Called;
+
 		// Validation Routine for question set that describes Imperial Grille Patterns
 		private void Validate_Questions()
 		{

@@ -350,9 +350,9 @@ Partial Public Class NonCS_WindowsetInitialSetup
         Dim xLayoutQ As Question
         Dim logicQ As Question
 
-        xLayoutQ = windowset.LayoutQuestions(Nothing)
+        xLayoutQ = windowset.LayoutQuestions(CStr(Nothing))
         If xLayoutQ IsNot Nothing Then
-            logicQ = windowset.LayoutQuestions(Nothing)
+            logicQ = windowset.LayoutQuestions(CStr(Nothing))
             If logicQ IsNot Nothing Then
                 If logicQ.Visible Then
                     xLayoutQ.Visible = logicQ.CurrentAnswer IsNot Nothing AndAlso logicQ.CurrentAnswerBackendName = "Yes"

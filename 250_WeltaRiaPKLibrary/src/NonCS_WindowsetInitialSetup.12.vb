@@ -66,7 +66,7 @@ Partial Public Class NonCS_WindowsetInitialSetup
                 ' CType throws.
                 Case SubUnitTypes.MullSash
                     'Glass is added 
-                    CType(NewSubUnit.glass, System.Collections.ArrayList).Add(CType(SourceADP, PKWindowParametrics.AGlassParametric).GenerateZALDETIAGlass)
+                    CType(NewSubUnit.glass, System.Collections.ArrayList).Add(CType(SourceADP, AGlassParametric).GenerateZALDETIAGlass)
             End Select
             Select Case ParentADP.AssignedType
                 Case ADPAssignedItemTypes.Window

@@ -465,7 +465,7 @@ Partial Public Class NonCS_WindowsetInitialSetup
   Private Function GetEdsTransomNumberWide(ByVal windowset As AWindowset) As Integer
     Dim numberWide As Integer = 1
 
-    Dim numberWideQuestion As Question = windowset.LayoutQuestions(Nothing)
+    Dim numberWideQuestion As Question = windowset.LayoutQuestions(CStr(Nothing))
     If (numberWideQuestion IsNot Nothing) Then
       Select Case numberWideQuestion.QuestionType
         Case QuestionTypes.CheckBox, QuestionTypes.RadioButton
@@ -511,7 +511,7 @@ Partial Public Class NonCS_WindowsetInitialSetup
     End If
 
     'Windowset is an EDS Door
-    Dim transomQuestion As Question = windowset.LayoutQuestions(Nothing)
+    Dim transomQuestion As Question = windowset.LayoutQuestions(CStr(Nothing))
     If transomQuestion Is Nothing OrElse transomQuestion.CurrentAnswer Is Nothing Then
       Return False
     End If

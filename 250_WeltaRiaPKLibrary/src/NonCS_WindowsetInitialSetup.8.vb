@@ -338,22 +338,22 @@ Partial Public Class NonCS_WindowsetInitialSetup
                                     ' answer also falls through to the four-piece names below.
                                     If Not IsNothing(qSplitStyle) AndAlso Not IsNothing(qSplitStyle.CurrentAnswerBackendName) Then
                                         If qSplitStyle.CurrentAnswerBackendName = "Bottom Left to Top Right Rail Only" Then
-                                            Dim strNames(1) As String
-                                            strNames(0) = "Bottom Right Glass"
-                                            strNames(1) = "Top Left Glass"
-                                            Return strNames
+                                            Dim strPieceNames(1) As String
+                                            strPieceNames(0) = "Bottom Right Glass"
+                                            strPieceNames(1) = "Top Left Glass"
+                                            Return strPieceNames
                                         ElseIf qSplitStyle.CurrentAnswerBackendName = "Top Left to Bottom Right Rail Only" Then
-                                            Dim strNames(1) As String
-                                            strNames(0) = "Bottom Left Glass"
-                                            strNames(1) = "Top Right Glass"
-                                            Return strNames
+                                            Dim strPieceNames(1) As String
+                                            strPieceNames(0) = "Bottom Left Glass"
+                                            strPieceNames(1) = "Top Right Glass"
+                                            Return strPieceNames
                                         Else
-                                            Dim strNames(3) As String
-                                            strNames(0) = "Lower Glass"
-                                            strNames(1) = "Left Glass"
-                                            strNames(2) = "Right Glass"
-                                            strNames(3) = "Upper Glass"
-                                            Return strNames
+                                            Dim strPieceNames(3) As String
+                                            strPieceNames(0) = "Lower Glass"
+                                            strPieceNames(1) = "Left Glass"
+                                            strPieceNames(2) = "Right Glass"
+                                            strPieceNames(3) = "Upper Glass"
+                                            Return strPieceNames
                                         End If
                                     End If
                                     Dim strNames(3) As String
@@ -424,22 +424,22 @@ Partial Public Class NonCS_WindowsetInitialSetup
                                     Dim qSplitStyle As Question = window.QuestionGroups.FindQuestion("Crossbuck Split")
                                     If Not IsNothing(qSplitStyle) AndAlso Not IsNothing(qSplitStyle.CurrentAnswerBackendName) Then
                                         If qSplitStyle.CurrentAnswer.BackendName = "Bottom Left to Top Right Rail Only" Then
-                                            Dim strNames(1) As String
-                                            strNames(0) = "Bottom Right Wood Panel"
-                                            strNames(1) = "Top Left Wood Panel"
-                                            Return strNames
+                                            Dim strPieceNames(1) As String
+                                            strPieceNames(0) = "Bottom Right Wood Panel"
+                                            strPieceNames(1) = "Top Left Wood Panel"
+                                            Return strPieceNames
                                         ElseIf qSplitStyle.CurrentAnswer.BackendName = "Top Left to Bottom Right Rail Only" Then
-                                            Dim strNames(1) As String
-                                            strNames(0) = "Bottom Left Wood Panel"
-                                            strNames(1) = "Top Right Wood Panel"
-                                            Return strNames
+                                            Dim strPieceNames(1) As String
+                                            strPieceNames(0) = "Bottom Left Wood Panel"
+                                            strPieceNames(1) = "Top Right Wood Panel"
+                                            Return strPieceNames
                                         Else
-                                            Dim strNames(3) As String
-                                            strNames(0) = "Bottom Wood Panel"
-                                            strNames(1) = "Left Wood Panel"
-                                            strNames(2) = "Right Wood Panel"
-                                            strNames(3) = "Top Wood Panel"
-                                            Return strNames
+                                            Dim strPieceNames(3) As String
+                                            strPieceNames(0) = "Bottom Wood Panel"
+                                            strPieceNames(1) = "Left Wood Panel"
+                                            strPieceNames(2) = "Right Wood Panel"
+                                            strPieceNames(3) = "Top Wood Panel"
+                                            Return strPieceNames
                                         End If
                                     End If
                                     Dim strNames(3) As String

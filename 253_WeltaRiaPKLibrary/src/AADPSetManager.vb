@@ -209,7 +209,7 @@ Public MustInherit Class AADPSetManager
             Cells(Position).ParentADP = Nothing
         End If
         If Cells(Position) IsNot Nothing Then
-            Cells(Position).RecalculationMethod = DrawingControl.RecalculationMethods.Standard
+            Cells(Position).RecalculationMethod = RecalculationMethods.Standard
         End If
 
         'Replace it with the new one.
@@ -219,7 +219,7 @@ Public MustInherit Class AADPSetManager
         If Cells(Position) IsNot Nothing Then
             ' The incoming child takes its size from this set. Passing Nothing leaves the slot
             ' empty.
-            Cells(Position).RecalculationMethod = DrawingControl.RecalculationMethods.FromParent
+            Cells(Position).RecalculationMethod = RecalculationMethods.FromParent
         End If
         If Cells(Position) IsNot Nothing Then
             Cells(Position).ParentADP = Me
@@ -323,7 +323,7 @@ Public MustInherit Class AADPSetManager
 
     End Function
 
-    Protected Overrides Sub EUEFManagerRecalculate(ByVal RecalculationSource As AAdvacnedDrawingParametric, ByVal LastRecalculationSource As AAdvacnedDrawingParametric, ByVal RecalculationDirection As DrawingControl.RecalculationDirections)
+    Protected Overrides Sub EUEFManagerRecalculate(ByVal RecalculationSource As AAdvacnedDrawingParametric, ByVal LastRecalculationSource As AAdvacnedDrawingParametric, ByVal RecalculationDirection As RecalculationDirections)
 
         ' ResizeOverall only acts when the change came up from a child.
         ' LastRecalculationSource is that child, and the container grows or shrinks by how far
@@ -384,7 +384,7 @@ Public MustInherit Class AADPSetManager
 
                         'If necessary, get the base object.
                         Dim oLimiter As New GeneralShapeParametric
-                        oLimiter.Shape = DrawingControl.ExtendedShapes.Rectangle
+                        oLimiter.Shape = ExtendedShapes.Rectangle
                         oLimiter.StartX = dX : oLimiter.StartY = dY
                         ' A held cell, or any cell during a ResizeOverall pass from a child,
                         ' gets a slot of its own current width. Only the other cells use the
@@ -451,7 +451,7 @@ Public MustInherit Class AADPSetManager
 
                         'If necessary, get the base object.
                         Dim oLimiter As New GeneralShapeParametric
-                        oLimiter.Shape = DrawingControl.ExtendedShapes.Rectangle
+                        oLimiter.Shape = ExtendedShapes.Rectangle
                         oLimiter.StartX = dX : oLimiter.StartY = dY
                         oLimiter.Width = Width
                         If Cells(iCurrent).HoldSize Or _

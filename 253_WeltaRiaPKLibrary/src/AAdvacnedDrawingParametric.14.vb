@@ -23,7 +23,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
     ''' with no case here either throws or returns Nothing, depending on
     ''' ThrowExceptionForUnhandledShape. Callers that pass False must check for Nothing.
     ''' </summary>
-    Public Shared Function GetMeasurementTypesForShape(SourceShape As ExtendedShapes, ThrowExceptionForUnhandledShape As Boolean) As List(Of ExtendedMeasurementTypes)
+    Public Shared Overloads Function GetMeasurementTypesForShape(SourceShape As ExtendedShapes, ThrowExceptionForUnhandledShape As Boolean) As List(Of ExtendedMeasurementTypes)
         ' The capacity of 16 is only a starting size. The longest list any case builds has eight
         ' entries, so no case grows past it.
         Dim MeasurementTypeList As New List(Of ExtendedMeasurementTypes)(16)

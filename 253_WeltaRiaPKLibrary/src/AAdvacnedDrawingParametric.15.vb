@@ -689,7 +689,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
   ''' </summary>
   ''' <param name="SourceObject">The object to copy from</param>
   ''' <remarks>This replaces the <see cref="CommonLibrary.ICopyFromExisting(Of T)">ICopyFromExisting</see> interface </remarks>
-  Public Overridable Sub CopyFromExisting(SourceObject As AAdvacnedDrawingParametric)
+  Public Overridable Overloads Sub CopyFromExisting(SourceObject As AAdvacnedDrawingParametric)
     ' Get everything in the serialized state, which are serializable
     ' anyway so this works...
     '  base serialized data replaces the base serialized data

@@ -725,7 +725,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 
 				' Generate the new ADP shape
 				offsetResultAdp.Components.Clear()
-				offsetResultAdp.Components.AddRange(offsetEdges.Select(Function(edge) edge.ToLineComponent))
+				offsetResultAdp.Components.AddRange(offsetEdges.Select(Function(edge) edge.ToAdpComponent))
 
 				Call SharedLibrary.DrawingHelpers.AssignGenericComponentLocations(offsetResultAdp.Components.ToArray)
 				offsetResultAdp.RecalcuatePropertiesFromComponents()

@@ -1,6 +1,6 @@
 Imports System.Math
-Imports SharedLibrary.DrawingHelpers
-Imports SharedLibrary.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.DrawingHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 
 Partial Public MustInherit Class AAdvacnedDrawingParametric
     Inherits ASerializableADP

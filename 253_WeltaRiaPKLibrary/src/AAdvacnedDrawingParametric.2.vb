@@ -207,14 +207,14 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
             End If
         End Set
     End Property
-    Public ReadOnly Property EndX() As Double
+    Public ReadOnly Property EndX() As Double Implements IAdvancedDrawingParametric.EndX
         Get
             ' Uses the overridable StartX and Width, so overriding either one also changes
             ' this. Example: StartX 10 and Width 30 give EndX 40.
             EndX = Me.StartX + Me.Width
         End Get
     End Property
-    Public ReadOnly Property EndY() As Double
+    Public ReadOnly Property EndY() As Double Implements IAdvancedDrawingParametric.EndY
         Get
             ' Example: StartY 5 and Height 20 give EndY 25.
             EndY = Me.StartY + Me.Height
@@ -256,6 +256,25 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
             End If
         End Set
     End Property
+    ''' <summary>
+    ''' Point that Face Location is based from (kept from 170, the older version, whose container parametrics use it).
+    ''' </summary>
+    Public Property FaceLocationReferencePoint() As PointD
+        Get
+            Return oFaceLocationReferencePoint
+        End Get
+        Set(ByVal value As PointD)
+            oFaceLocationReferencePoint = value
+            OnPropertyChanged("FaceLocationReferencePoint")
+        End Set
+    End Property
+    Private oFaceLocationReferencePoint As PointD
+
+    ''' <summary>The layers without a list to add to (DrawMeLayers(Nothing)).</summary>
+    Public Overloads Function DrawMeLayers() As ArrayList
+        Return DrawMeLayers(Nothing)
+    End Function
+
     Public Overridable Property HeadRadius() As Double Implements IAdvancedDrawingParametric.HeadRadius
         Get
             HeadRadius = Me.dHeadRadius

@@ -637,7 +637,7 @@ Partial MustInherit Class AAdvacnedDrawingParametric
     ''' then each drawing detail's layers, in that order. Nothing is returned when
     ''' ValidForDrawing fails.
     ''' </summary>
-    Public Overridable Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList
+    Public Overridable Overloads Function DrawMeLayers(ByRef oALLayers As System.Collections.ArrayList) As System.Collections.ArrayList Implements IAdvancedDrawingParametric.DrawMeLayers
         Dim oArrList As New System.Collections.ArrayList
         If ValidForDrawing() Then
             Dim oGeneralLayer As New Primes.LayerContainer(DrawingSettings.LayerName)
@@ -724,7 +724,7 @@ Partial MustInherit Class AAdvacnedDrawingParametric
             ' This relies on SetImage having appended the image as the last region item.
             ' Enumerable.Last throws InvalidOperationException when there are no items.
             Dim oImage As Primes.DrawRegion.RegionImage = _
-            Linq.Enumerable.Last(Linq.Enumerable.Select(Linq.Enumerable.OfType(Of Primes.DrawRegion.RegionItem)(oRegion.RegionItems), Function(ri) ri))
+            Linq.Enumerable.Last(Linq.Enumerable.Select(Linq.Enumerable.OfType(Of Primes.DrawRegion.RegionImage)(oRegion.RegionItems), Function(ri) ri))
             If DrawingSettings.TileImage Then
                 oImage.TileImage = True
                 oImage.WrapMode = DrawingSettings.WrapMode

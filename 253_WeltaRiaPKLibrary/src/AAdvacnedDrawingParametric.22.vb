@@ -1,6 +1,6 @@
 Imports DorroTo.RenderControl.Primes
 Imports ZALDETIA.CommonLibrary
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 Imports System.Math
 
 Partial Public MustInherit Class AAdvacnedDrawingParametric
@@ -164,8 +164,8 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 
         ' Labels are rounded to DecimalTolerance places: a width of 12.3456 with tolerance 2 reads
         ' "Width: 12.35". The width line sits 2 units off StartY.
-        If ReportLocations.Width Then oReportLayer.AddPrime(New DrawDimensionLine(Convert.ToSingle(Me.StartX), Convert.ToSingle(Me.StartY - 2), Convert.ToSingle(Me.StartX + Me.Width), Convert.ToSingle(Me.StartY - 2), 0, "Width: " & Round(Me.Width, ReportLocations.DecimalTolerance).ToString, 10, Drawing.Color.White, "Arial", 0, DimensionOrientation.Horizontal, True))
-        If ReportLocations.Height Then oReportLayer.AddPrime(New DrawDimensionLine(Convert.ToSingle(Me.StartX - 2), Convert.ToSingle(Me.StartY), Convert.ToSingle(Me.StartX - 2), Convert.ToSingle(Me.StartY + Me.Height), 0, "Height: " & Round(Me.Height, ReportLocations.DecimalTolerance).ToString, 10, Drawing.Color.White, "Arial", 0, DimensionOrientation.Vertical, True))
+        If ReportLocations.Width Then oReportLayer.AddPrime(New DrawDimensionLine(Convert.ToSingle(Me.StartX), Convert.ToSingle(Me.StartY - 2), Convert.ToSingle(Me.StartX + Me.Width), Convert.ToSingle(Me.StartY - 2), 0, "Width: " & Math.Round(Me.Width, ReportLocations.DecimalTolerance).ToString, 10, Drawing.Color.White, "Arial", 0, DimensionOrientation.Horizontal, True))
+        If ReportLocations.Height Then oReportLayer.AddPrime(New DrawDimensionLine(Convert.ToSingle(Me.StartX - 2), Convert.ToSingle(Me.StartY), Convert.ToSingle(Me.StartX - 2), Convert.ToSingle(Me.StartY + Me.Height), 0, "Height: " & Math.Round(Me.Height, ReportLocations.DecimalTolerance).ToString, 10, Drawing.Color.White, "Arial", 0, DimensionOrientation.Vertical, True))
         ' The radius leader runs 20 units to the right from the corner at (StartX + Width, StartY
         ' + Height).
         If ReportLocations.Radius Then oReportLayer.AddPrime(New DrawDimensionLine(Convert.ToSingle(Me.StartX + Me.Width), Convert.ToSingle(Me.StartY + Me.Height), Convert.ToSingle(Me.StartX + Me.Width + 20), Convert.ToSingle(Me.StartY + Me.Height), 0, "Radius: " & SharedLibrary.MathHelpers.Round(Me.Radius, ReportLocations.DecimalTolerance, GeneralMath.RoundDirection.Nearest), 10, Drawing.Color.White, "Arial", 0, DimensionOrientation.RadiusDiameter, True))
@@ -185,7 +185,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
                         Dim DimLineStartPoint As PointD = DimensionTextOffsetVector.GetDestinationPoint(Component.StartPoint)
                         Dim DimLineEndPoint As PointD = DimensionTextOffsetVector.GetDestinationPoint(Component.EndPoint)
 
-                        oReportLayer.AddPrime(New DrawDimensionLine(Convert.ToSingle(DimLineStartPoint.X), Convert.ToSingle(DimLineStartPoint.Y), Convert.ToSingle(DimLineEndPoint.X), Convert.ToSingle(DimLineEndPoint.Y), 0, Round(Component.Length, ReportLocations.DecimalTolerance).ToString, 10, Drawing.Color.White, "Arial", 0, DimensionOrientation.RadiusDiameter, True))
+                        oReportLayer.AddPrime(New DrawDimensionLine(Convert.ToSingle(DimLineStartPoint.X), Convert.ToSingle(DimLineStartPoint.Y), Convert.ToSingle(DimLineEndPoint.X), Convert.ToSingle(DimLineEndPoint.Y), 0, Math.Round(Component.Length, ReportLocations.DecimalTolerance).ToString, 10, Drawing.Color.White, "Arial", 0, DimensionOrientation.RadiusDiameter, True))
                 End Select
             Next
         End If

@@ -6,7 +6,6 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 
 #Region "Events"
 
-    Public Event PropertyChanged As System.ComponentModel.PropertyChangedEventHandler Implements System.ComponentModel.INotifyPropertyChanged.PropertyChanged
 
 #End Region
 

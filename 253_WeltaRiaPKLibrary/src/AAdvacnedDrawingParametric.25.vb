@@ -34,7 +34,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 
 #Region "DefaultPropertyRequested Event"
 
-    Protected Overridable Sub OnDefaultPropertyRequested(ByVal RequestedDimensions() As ExtendedMeasurementTypes)
+    Protected Overridable Sub OnDefaultPropertyRequested(ByVal ParamArray RequestedDimensions() As ExtendedMeasurementTypes)
         ' Handlers receive an empty parameter array rather than Nothing when no parameter names
         ' are requested.
         RaiseEvent DefaultPropertyRequested(Me, New DefaultPropertyRequestedEventArgs(Me, RequestedDimensions, New String() {}))

@@ -660,8 +660,8 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
     ''' limitationMessage is stored as given.
     ''' </summary>
     Public Sub AddLimitation(ByVal messageId As Integer, ByVal limitationMessage As String,
-                             ByVal limitationLevel As LimitationLevels, ByVal source As Object,
-                             ByVal limitationType As LimitationTypes)
+                             ByVal limitationLevel As LimitationLevels, Optional ByVal source As Object = Nothing,
+                             Optional ByVal limitationType As LimitationTypes = LimitationTypes.None)
         Dim dataAccess As WeltaRia.Data.IDataAccess = Me.GetDataAccess()
         If dataAccess IsNot Nothing Then
             limitationMessage = dataAccess.GetStandardPKMessageTranslation(messageId, limitationMessage)

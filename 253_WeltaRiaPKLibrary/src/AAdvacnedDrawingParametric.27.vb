@@ -690,6 +690,8 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
     Public Enum SyncToWindowRequestReasons As Integer
         NotSpecified = 0
         Recalculated = 1
+        ' Members the PK libraries name (appended).
+        Recalculate = 2
     End Enum
 #End Region
 

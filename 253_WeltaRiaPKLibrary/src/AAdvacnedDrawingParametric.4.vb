@@ -245,6 +245,13 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         SyncToAssignedQuestion(PropertyName, TargetQuestion)
     End Sub
 
+    ''' <summary>
+    ''' The base class syncs no other assigned items. Subclasses override this to handle their own.
+    ''' </summary>
+    Protected Overridable Sub SyncToAssignedOther(ByVal PropertyName As String, ByVal TargetOther As Object)
+
+    End Sub
+
     Protected Sub SyncToAssignedOtherWithEvent(ByVal PropertyName As String, ByVal TargetOther As Object)
         If OnSyncingToAssignedOther(PropertyName, TargetOther) Then Exit Sub
         SyncToAssignedOther(PropertyName, TargetOther)

@@ -13,7 +13,7 @@ Imports WeltaRia.CommonLibrary.DataAccessClient
 
 Partial Public MustInherit Class AAdvacnedDrawingParametric
     Inherits WeltaRia.ASerializableADP
-    Implements WeltaRia.IAdvancedDrawingParametric
+    Implements IAdvancedDrawingParametric
     Implements INotifyPropertyChanged
 #Region "Member Data"
 

@@ -154,10 +154,10 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
 
         Dim center As New PointD(cX, cY)
 
-        Dim lnStartY As Double = WeltaRia.SharedLibrary.DrawingHelpers.GetYValueFromCircle(Me.StartX, _
+        Dim lnStartY As Double = SharedLibrary.DrawingHelpers.GetYValueFromCircle(Me.StartX, _
                                                                                                    center, _
                                                                                                    Me.Radius)
-        Dim EndY As Double = WeltaRia.SharedLibrary.DrawingHelpers.GetYValueFromCircle(Me.EndX, _
+        Dim EndY As Double = SharedLibrary.DrawingHelpers.GetYValueFromCircle(Me.EndX, _
                                                                                                center, _
                                                                                                Me.Radius)
         Dim startPoint As New PointD(Me.StartX, lnStartY)
@@ -172,10 +172,10 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         ' The head lies on a concentric circle FaceDimension larger, so head and sill stay
         ' FaceDimension apart along every radius. The sides at StartX and EndX join the two
         ' arcs.
-        nbNewY1 = WeltaRia.SharedLibrary.DrawingHelpers.GetYValueFromCircle(Me.StartX, _
+        nbNewY1 = SharedLibrary.DrawingHelpers.GetYValueFromCircle(Me.StartX, _
                                                                                     center, _
                                                                                     Me.Radius + Me.FaceDimension)
-        nbNewY2 = WeltaRia.SharedLibrary.DrawingHelpers.GetYValueFromCircle(Me.EndX, _
+        nbNewY2 = SharedLibrary.DrawingHelpers.GetYValueFromCircle(Me.EndX, _
                                                                                     center, _
                                                                                     Me.Radius + Me.FaceDimension)
         Dim nnewStart As New PointD(Me.StartX, nbNewY1)

@@ -8,14 +8,15 @@ Imports ZALDETIA.Protocol
 Imports DI = WeltaRia.DimensionIDs
 Imports EI = WeltaRia.ErrorIDs
 Imports PrP = WeltaRia.AadvancedDrawingParametricProperties
-Imports SharedLibrary
-Imports SharedLibrary.ProductConfigurationHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary.ProductConfigurationHelpers
 Imports System.Windows.Forms
 Imports ZALDETIA.Shapes.PrimeAdapter
 
+<Serializable()>
 Partial Public MustInherit Class AAdvacnedDrawingParametric
     Inherits ASerializableADP
-    Implements IAdvancedDrawingParametric, INotifyPropertyChanged
+    Implements IAdvancedDrawingParametric, INotifyPropertyChanged, IMessageLogger
 
 #Region " Constants "
 

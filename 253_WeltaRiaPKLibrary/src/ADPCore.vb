@@ -15,6 +15,8 @@ Public Enum GeneralOrientations
     Horizontal
     Vertical
     NotSpecified
+    ' Members the PK libraries name (appended).
+    None = 5
 End Enum
 ''' <summary>
 ''' Types of measurements vailable to be measured on a Dimension Template
@@ -74,6 +76,11 @@ Public Enum BayBowHeightOffsetTypes
     HeadOffset
     SeatOffset
     CustomOffset
+    ' Members the PK libraries name (appended).
+    HeadBoard = 8
+    HeadBoardHeightOffset = 9
+    SeatBoard = 10
+    SeatBoardHeightOffset = 11
 End Enum
 ''' <summary>
 ''' Used by defined Components to indicate to a measurement what Anchor Point to use in measuring it's value.
@@ -89,6 +96,14 @@ Public Enum ComponentLocations
     RightHead
     LeftSill
     RightSill
+    ' Members the PK libraries name (appended).
+    Bottom = 17
+    BottomLeft = 18
+    BottomRight = 19
+    Horizontal = 20
+    Top = 21
+    TopLeft = 22
+    TopRight = 23
 End Enum
 ''' <summary>
 ''' Options for how to fill each cell in the grid
@@ -210,6 +225,8 @@ End Enum
 Public Enum ADPDrawingTypes
     Standard
     Dashed
+    ' Members the PK libraries name (appended).
+    Line = 4
 End Enum
 Public Enum ADPGroupSizingMethods
     KeepSize
@@ -236,6 +253,9 @@ Public Enum ADPManagerTypes
     GridManager
     PairManager
     GroupManager
+    ' Members the PK libraries name (appended).
+    ADPGROUP_MANAGED_SIZING = 8
+    ADPGroupManager = 9
 End Enum
 Public Enum ADPPairingMethods
     NotSpecified
@@ -249,6 +269,8 @@ Public Enum ComponentTypes
     Radius
     Text
     Region
+    ' Members the PK libraries name (appended).
+    Vector = 4
 End Enum
 Public Enum ELMParametricTypes
     NotSpecified
@@ -323,6 +345,31 @@ Public Enum ExtendedMeasurementTypes
     SillRadius = 11100
     SillMinorRadius = 11101
     SillMajorRadius = 11102
+    ' Members the PK libraries name (appended).
+    FaceDimension = 11103
+    ' Members the PK libraries name (appended).
+    Angle = 11170
+    AngleA = 11171
+    AngleB = 11172
+    CornerX = 11173
+    CornerY = 11174
+    Depth = 11175
+    Diameter = 11176
+    Facing = 11177
+    HeightRight = 11178
+    InnerDiameter = 11179
+    InnerRadius = 11180
+    Length = 11181
+    OuterDiameter = 11182
+    OuterRadius = 11183
+    Radius1 = 11184
+    Radius2 = 11185
+    Radius3 = 11186
+    Radius4 = 11187
+    ShapeSpecificWidth = 11188
+    SweepAngle = 11189
+    Thickness = 11190
+    WidthLeft = 11191
 End Enum
 ''' <summary>
 ''' Values are explicit and do not follow declaration order, e.g. RightTriangle is 5 while
@@ -441,6 +488,149 @@ Public Enum ExtendedShapes
     QuarterArchOutQuarterEllipseIn = 2111
     QuarterArchOutQuarterEllipticalMajorEyebrowIn = 2112
     QtrEllipticalEyebrowOutQtrEllipticalMajorEyebrowIn = 2113
+    ' Members the PK libraries name (appended).
+    ArchElip = 30282
+    ArchRad = 30283
+    ArchSeg = 30284
+    ArchedDesignStyle_3 = 30285
+    BulletS = 30286
+    Circle = 30287
+    ClosedX = 30288
+    ClosedXFromTop = 30289
+    ConfigurableFlattop = 30290
+    ContinuousRailBase = 30291
+    ContinuousRailBullet = 30292
+    ContinuousRailEliptical = 30293
+    ContinuousRailMitt = 30294
+    ContinuousRailOverlay = 30295
+    ContinuousRailScallop = 30296
+    CrossBar = 30297
+    CrossSquared = 30298
+    Deco = 30299
+    Dome = 30300
+    Door_Quarter_UL = 30301
+    Door_Quarter_UR = 30302
+    DoubleTrapezoid = 30303
+    EdgeGuard = 30304
+    Ellipse_Bottom = 30305
+    Ellipse_CCW = 30306
+    Ellipse_CW = 30307
+    Ellipse_Left = 30308
+    Ellipse_Quarter_UR = 30309
+    Ellipse_Right = 30310
+    Ellipse_Special2 = 30311
+    Ellipse_Top = 30312
+    ExitDevice_NarrowStile = 30313
+    ExitDevice_Wide = 30314
+    ExitDevice_wwl = 30315
+    ExtendedGallery_RailTriangleShape = 30316
+    Fixed_One_Curved_Side = 30317
+    Fixed_One_Curved_Side2 = 30318
+    Fixed_One_Curved_Side_Different_Heights = 30319
+    Fixed_One_Curved_Side_Equal_Heights = 30320
+    Fixed_One_Curved_Side_Equal_Heights2 = 30321
+    Fixed_One_Rectangular_Side = 30322
+    Fixed_One_Rectangular_Side2 = 30323
+    Glass_Spandrel = 30324
+    Gothic_Bottom10 = 30325
+    Gothic_Bottom11 = 30326
+    Gothic_Bottom12 = 30327
+    Gothic_Bottom7 = 30328
+    Gothic_Left1 = 30329
+    Gothic_Left10 = 30330
+    Gothic_Left11 = 30331
+    Gothic_Left12 = 30332
+    Gothic_Left2 = 30333
+    Gothic_Left3 = 30334
+    Gothic_Left4 = 30335
+    Gothic_Left5 = 30336
+    Gothic_Left6 = 30337
+    Gothic_Right1 = 30338
+    Gothic_Right10 = 30339
+    Gothic_Right11 = 30340
+    Gothic_Right12 = 30341
+    Gothic_Right2 = 30342
+    Gothic_Right3 = 30343
+    Gothic_Right4 = 30344
+    Gothic_Right5 = 30345
+    Gothic_Right6 = 30346
+    Gothic_Top1 = 30347
+    Gothic_Top10 = 30348
+    Gothic_Top7 = 30349
+    IcrossHDoorInclusiveCrossbar = 30350
+    InsideRailDefault = 30351
+    InsideStileDefault = 30352
+    IntermediateRailBase = 30353
+    IntermediateRailBullet = 30354
+    IntermediateRailDiamondBullet = 30355
+    IntermediateRailMitt = 30356
+    IntermediateRailOverlay = 30357
+    IntermediateRailScallop = 30358
+    IntermediateRailTriangle = 30359
+    LeftTriangleWide = 30360
+    Louver_A = 30361
+    Louver_B = 30362
+    Louver_C = 30363
+    None = 30364
+    Parametric = 30365
+    PentagonB = 30366
+    PentagonS = 30367
+    PentagonW = 30368
+    Pentagonal13A16A = 30369
+    Pentagonal9C = 30370
+    PortDoor_Insert_Bottom = 30371
+    PortDoor_Insert_Top = 30372
+    PortDoor_Insert_TopBottom = 30373
+    PortTriangle_Left = 30374
+    PortTriangle_Right = 30375
+    Port_Circle = 30376
+    PullBar = 30377
+    QuarterCircle_LL = 30378
+    QuarterCircle_LR = 30379
+    QuarterCircle_UL = 30380
+    QuarterCircle_UR = 30381
+    Radius = 30382
+    RectangleTBF = 30383
+    RectangularArch = 30384
+    RoundBackOval = 30385
+    RoundBackShape = 30386
+    RoundFrontOval = 30387
+    ShapeStandard = 30388
+    SideLite_Notch = 30389
+    Slab = 30390
+    SnRElipticalRail = 30391
+    SnRGable = 30392
+    SnRGableDamaged = 30393
+    SnRJetSeries51 = 30394
+    SnRStandardShape = 30395
+    SnRTriangleFan = 30396
+    SnRcrossbuck = 30397
+    SnRcrossbucktwobottomtwotop = 30398
+    SnRthreebottomandtwotop = 30399
+    SnRthreebottomandtwotop2 = 30400
+    Special_Triangle_Shape_00 = 30401
+    Special_Triangle_Shape_15 = 30402
+    SquareArch = 30403
+    StandardShapes = 30404
+    ThreeBottomTwoTop = 30405
+    ThreeBottomTwoTop1301 = 30406
+    Trapezoid = 30407
+    Trapezoid13A16A = 30408
+    TrapezoidDoor = 30409
+    TriangleA = 30410
+    TriangleB = 30411
+    TriangleC = 30412
+    TriangleD = 30413
+    TriangleE = 30414
+    TriangleWide = 30415
+    WeepHole_A = 30416
+    WeepHole_B = 30417
+    WeepHole_C = 30418
+    WeepHole_D = 30419
+    WeepHole_E = 30420
+    cShapeFlatWithBeading = 30421
+    cShapeOverlayStileLock = 30422
+    cShapeUglyArched = 30423
 End Enum
 
 Namespace PkGeometry

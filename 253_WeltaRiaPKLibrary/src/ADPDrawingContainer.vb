@@ -5,7 +5,6 @@ Public Structure ADPDrawingContainer
     Public DrawSection As Integer
     Public Parametric As AAdvacnedDrawingParametric
     Public Sub New(ByVal NewParametric As AAdvacnedDrawingParametric, ByVal NewDrawSection As Integer)
-        Me = New ADPDrawingContainer
         DrawSection = NewDrawSection
         Parametric = NewParametric
     End Sub

@@ -133,7 +133,7 @@ Public Class SingleHungParametric
         If TopPortion Is Nothing Then
 
             TopPortion = New GenericGlassParametric
-            TopPortion.AssignedOffsetSettings = New ParadigmPlus.OffsetSettings(1, 1, 1, 0)
+            TopPortion.AssignedOffsetSettings = New OffsetSettings(1, 1, 1, 0)
             TopPortion.SubUnitCreationAttributes.SubUnitName = "Upper " + TopPortion.SubUnitCreationAttributes.SubUnitName
             OnSubParametricAdded(Me, TopPortion)
 
@@ -142,7 +142,7 @@ Public Class SingleHungParametric
         If BottomPortion Is Nothing Then
 
             BottomPortion = New GenericSashParametric
-            BottomPortion.AssignedOffsetSettings = New ParadigmPlus.OffsetSettings(1, 1, 0, 1)
+            BottomPortion.AssignedOffsetSettings = New OffsetSettings(1, 1, 0, 1)
             BottomPortion.SubUnitCreationAttributes.SubUnitName = "Lower " + BottomPortion.SubUnitCreationAttributes.SubUnitName
             OnSubParametricAdded(Me, BottomPortion)
 
@@ -350,7 +350,7 @@ Public Class DoubleHungParametric
 
             ' Both portions are sashes, and each is created only when missing.
             TopPortion = New GenericSashParametric
-            TopPortion.AssignedOffsetSettings = New ParadigmPlus.OffsetSettings(1, 1, 1, 1)
+            TopPortion.AssignedOffsetSettings = New OffsetSettings(1, 1, 1, 1)
             TopPortion.SubUnitCreationAttributes.SubUnitName = "Upper " + TopPortion.SubUnitCreationAttributes.SubUnitName
             OnSubParametricAdded(Me, TopPortion)
 
@@ -359,7 +359,7 @@ Public Class DoubleHungParametric
         If BottomPortion Is Nothing Then
 
             BottomPortion = New GenericSashParametric
-            BottomPortion.AssignedOffsetSettings = New ParadigmPlus.OffsetSettings(1, 1, 1, 1)
+            BottomPortion.AssignedOffsetSettings = New OffsetSettings(1, 1, 1, 1)
             BottomPortion.SubUnitCreationAttributes.SubUnitName = "Lower " + BottomPortion.SubUnitCreationAttributes.SubUnitName
             OnSubParametricAdded(Me, BottomPortion)
 

@@ -24,14 +24,14 @@ Public MustInherit Class AGarageDoorParametric
     ''' The getter never returns Nothing. If the field is unset, or has been set to Nothing, a
     ''' default OffsetSettings is created.
     ''' </summary>
-    Public Property ImageOffsetSettings() As ParadigmPlus.OffsetSettings
+    Public Property ImageOffsetSettings() As OffsetSettings
         Get
             If _imageOffsetSettings Is Nothing Then
-                _imageOffsetSettings = New ParadigmPlus.OffsetSettings()
+                _imageOffsetSettings = New OffsetSettings()
             End If
             Return _imageOffsetSettings
         End Get
-        Set(ByVal value As ParadigmPlus.OffsetSettings)
+        Set(ByVal value As OffsetSettings)
             _imageOffsetSettings = value
         End Set
     End Property
@@ -81,7 +81,7 @@ Public MustInherit Class AGarageDoorParametric
         Return oGridLayers
     End Function
 
-    Private Sub PrefixImagePath(ByVal adp As AAdvacnedDrawingParametric, ByVal adpType As ParadigmPlus.AdvancedDrawingParametricTypes)
+    Private Sub PrefixImagePath(ByVal adp As AAdvacnedDrawingParametric, ByVal adpType As AdvancedDrawingParametricTypes)
         Dim imagesRelativePath As String = Nothing
         Select Case adpType
             Case AdvancedDrawingParametricTypes.GarageDoorSection
@@ -221,7 +221,7 @@ Public MustInherit Class AGarageDoorParametric
                 Case ImageOffsetKey
                     ' Compared through OffsetSettings.Parse and the type's <> operator, not as
                     ' text.
-                    Return Me.ImageOffsetSettings <> ParadigmPlus.OffsetSettings.Parse(TargetQuestion.CurrentStringValue)
+                    Return Me.ImageOffsetSettings <> OffsetSettings.Parse(TargetQuestion.CurrentStringValue)
                 Case ImageColorMatrixKey
                     Return Me.DrawingSettings.ColorMatrix <> TargetQuestion.CurrentStringValue
                 Case FillColorKey

@@ -148,7 +148,7 @@ Public Class AMullSegmentADP
 
 #Region " Register References - Common Code - Do Not Modify "
 
-    Public Overrides Sub RegisterReferences(ByVal Settings As UDFLibrary.ADPRegisterReferencesSettings)
+    Public Overrides Sub RegisterReferences(ByVal Settings As ADPRegisterReferencesSettings)
         MyBase.RegisterReferences(Settings)
 
         ' Resolves only when no object is set and the ID is non-empty. The first match wins, and

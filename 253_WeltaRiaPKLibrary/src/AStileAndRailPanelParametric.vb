@@ -68,8 +68,8 @@ Public MustInherit Class AStileAndRailPanelParametric
 
 #Region " Methods "
 
-    Public Overrides Sub Recalculate(RecalculationSource As CommonLibrary.AAdvacnedDrawingParametric, LastRecalculationSource As CommonLibrary.AAdvacnedDrawingParametric,
-                                     RecalculationDirection As CommonLibrary.RecalculationDirections)
+    Public Overrides Sub Recalculate(RecalculationSource As AAdvacnedDrawingParametric, LastRecalculationSource As AAdvacnedDrawingParametric,
+                                     RecalculationDirection As RecalculationDirections)
 
         MyBase.Recalculate(RecalculationSource, LastRecalculationSource, RecalculationDirection)
 
@@ -79,7 +79,7 @@ Public MustInherit Class AStileAndRailPanelParametric
     End Sub
 
 
-    Public Overrides Sub CopyFromExisting(SourceObject As CommonLibrary.AAdvacnedDrawingParametric)
+    Public Overrides Sub CopyFromExisting(SourceObject As AAdvacnedDrawingParametric)
 
         MyBase.CopyFromExisting(SourceObject)
 
@@ -216,7 +216,7 @@ Public Class StileAndRailDoorSystem
 
     End Sub
 
-    Public Overrides Sub CopyFromExisting(SourceObject As CommonLibrary.AAdvacnedDrawingParametric)
+    Public Overrides Sub CopyFromExisting(SourceObject As AAdvacnedDrawingParametric)
         MyBase.CopyFromExisting(SourceObject)
 
         Dim oTypedSource As StileAndRailDoorSystem = TryCast(SourceObject, StileAndRailDoorSystem)
@@ -245,7 +245,7 @@ Public Class StileAndRailDoorSystem
         End If
     End Sub
 
-    Protected Overrides Function GetClonedInstance() As CommonLibrary.AAdvacnedDrawingParametric
+    Protected Overrides Function GetClonedInstance() As AAdvacnedDrawingParametric
         Return New StileAndRailDoorSystem
     End Function
 
@@ -491,7 +491,7 @@ Public Class StileAndRailDoorSystem
 
     End Function
 
-    Public Overrides ReadOnly Property Type As CommonLibrary.AdvancedDrawingParametricTypes
+    Public Overrides ReadOnly Property Type As AdvancedDrawingParametricTypes
         Get
             Return AdvancedDrawingParametricTypes.SnRDoorSystem
         End Get
@@ -503,8 +503,8 @@ Public Class StileAndRailDoorSystem
         End Get
     End Property
 
-    Public Overrides Sub Recalculate(RecalculationSource As CommonLibrary.AAdvacnedDrawingParametric, LastRecalculationSource As CommonLibrary.AAdvacnedDrawingParametric,
-                                     RecalculationDirection As CommonLibrary.RecalculationDirections)
+    Public Overrides Sub Recalculate(RecalculationSource As AAdvacnedDrawingParametric, LastRecalculationSource As AAdvacnedDrawingParametric,
+                                     RecalculationDirection As RecalculationDirections)
 
         If HistoryEnabled Then
             AddPkLogEntry(CreatePkLogEntry(Me.GetType.Name.ToString, ReportSubUnitInfo, "Recalculate"))
@@ -612,7 +612,7 @@ Public Class StileAndRailDoorSystem
 
             End If
 
-            oRail.Recalculate(RecalculationSource, Me, CommonLibrary.RecalculationDirections.FromParent)
+            oRail.Recalculate(RecalculationSource, Me, RecalculationDirections.FromParent)
 
         Next
 

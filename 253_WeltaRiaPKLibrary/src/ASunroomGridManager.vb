@@ -141,7 +141,7 @@ Public Class ASunroomGridManager
 
 #Region "EUEFManagerRecalculate"
 
-    Protected Overrides Sub EUEFManagerRecalculate(ByVal RecalculationSource As AAdvacnedDrawingParametric, ByVal LastRecalculationSource As AAdvacnedDrawingParametric, ByVal RecalculationDirection As ExtendedUtilityEquationControlFramework.RecalculationDirections)
+    Protected Overrides Sub EUEFManagerRecalculate(ByVal RecalculationSource As AAdvacnedDrawingParametric, ByVal LastRecalculationSource As AAdvacnedDrawingParametric, ByVal RecalculationDirection As RecalculationDirections)
 
         ' Without cells, nothing is laid out, no sizes are written and no events or sync are
         ' raised.
@@ -152,7 +152,7 @@ Public Class ASunroomGridManager
         'If the recalculation is coming from the child, lets see if we contain a single
         'ADP...if we do, then just copy ourself off of it...the network line math below does not take into account
         'Special single case needs
-        If RecalculationDirection = ExtendedUtilityEquationControlFramework.RecalculationDirections.FromChild Then
+        If RecalculationDirection = RecalculationDirections.FromChild Then
             If Me.RowCount = 1 AndAlso Me.ColumnCount = 1 Then
                 Dim child As AAdvacnedDrawingParametric = Me.GetCellADP(0, 0)
                 If child IsNot Nothing Then
@@ -354,7 +354,7 @@ Public Class ASunroomGridManager
 
                             ' Runs after the copy, so the cell recalculates from the geometry it
                             ' was just given.
-                            Me.Cells(iRow, iCol).Recalculate(RecalculationSource, Me, ExtendedUtilityEquationControlFramework.RecalculationDirections.FromParent)
+                            Me.Cells(iRow, iCol).Recalculate(RecalculationSource, Me, RecalculationDirections.FromParent)
 
                             ' Ratio of the size the cell settled on to the size it was given, so a
                             ' cell 45 wide in a 50 slot stores 0.9. A 0/0 result is NaN, which is

@@ -14,7 +14,7 @@ Public MustInherit Class ATemplateConstraintListBase(Of T As ITemplateConstraint
     ''' Returns the current items as an array of the specified type
     ''' </summary>
     ''' <remarks></remarks>
-    Public Overloads Function ToArray() As T()
+    Public Overloads Function ToArray() As T() Implements ITemplateConstraintListBase(Of T).ToArray
         ' This hides List(Of T).ToArray and returns the same typed array of items, in list
         ' order.
         Return MyBase.ToArray

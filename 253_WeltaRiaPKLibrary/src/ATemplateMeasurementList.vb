@@ -47,7 +47,7 @@ Public MustInherit Class ATemplateMeasurementListBase(Of T As ITemplateMeasureme
     ''' Returns the current items as an array of the specified type
     ''' </summary>
     ''' <remarks></remarks>
-    Public Overloads Function ToArray() As T()
+    Public Overloads Function ToArray() As T() Implements ITemplateMeasurementListBase(Of T).ToArray
         ' This hides List(Of T).ToArray and returns the same typed array, in list order.
         Return MyBase.ToArray
     End Function

@@ -180,7 +180,7 @@ Public Class CrossBuckConfigurationParametric
     End Sub
 
     'If recalculatede is called on this parametric, it will in turn recalculate all of its children
-    Public Overrides Sub Recalculate(ByVal RecalculationSource As AAdvacnedDrawingParametric, ByVal LastRecalculationSource As AAdvacnedDrawingParametric, ByVal RecalculationDirection As PKLibrary.AAdvacnedDrawingParametric.RecalculationDirections)
+    Public Overrides Sub Recalculate(ByVal RecalculationSource As AAdvacnedDrawingParametric, ByVal LastRecalculationSource As AAdvacnedDrawingParametric, ByVal RecalculationDirection As RecalculationDirections)
 
         'Clear the child parametrics collection so that it can be loaded again with the current child parametrics of this object
         Me.ChildParametrics.Clear()
@@ -309,7 +309,7 @@ Public Class CrossBuckConfigurationParametric
             ' not recalculated.
             If IsNothing(oAlphaRailFromFill) = False Then
                 oAlphaRail.SimpleCopyFromExisting(oAlphaRailFromFill)
-                oAlphaRail.Recalculate(RecalculationSource, Me, AAdvacnedDrawingParametric.RecalculationDirections.FromParent)
+                oAlphaRail.Recalculate(RecalculationSource, Me, RecalculationDirections.FromParent)
             End If 'If IsNothing(oAlphaRailFromFill) = False Then
         End If 'If bRecalculateAlphaRail = true Then
 
@@ -336,7 +336,7 @@ Public Class CrossBuckConfigurationParametric
 
             If IsNothing(oBetaRailFromFill) = False Then
                 oBetaRail.SimpleCopyFromExisting(oBetaRailFromFill)
-                oBetaRail.Recalculate(RecalculationSource, Me, AAdvacnedDrawingParametric.RecalculationDirections.FromParent)
+                oBetaRail.Recalculate(RecalculationSource, Me, RecalculationDirections.FromParent)
             End If 'If IsNothing(oBetaRailFromFill) = False Then
         End If 'If bRecalculateBetaRail = True Then
 

@@ -4,11 +4,8 @@
 ''' </summary>
 Public Structure PointComponentsParing
     Public SourcePoint As PointD
-    Public Components As Generic.List(Of WeltaRia.PKInterface.IComponent)
-    Public Sub New(ByVal NewSourcePoint As PointD, ByVal NewComponents As Generic.List(Of WeltaRia.PKInterface.IComponent))
-        ' Starts from a default instance so every field has a value before the passed ones are
-        ' set.
-        Me = New PointComponentsParing
+    Public Components As Generic.List(Of IComponent)
+    Public Sub New(ByVal NewSourcePoint As PointD, ByVal NewComponents As Generic.List(Of IComponent))
         SourcePoint = NewSourcePoint
         Components = NewComponents
     End Sub
@@ -27,7 +24,6 @@ Public Structure ExtendedPointDetails
     Public IsForeignPoint As Boolean 'Point is from another shape than the shape component (not the one from the shape component)
     Public IsSharedVertex As Boolean 'Is a shared vertex between two or more Polygons
     Public Sub New(ByVal NewSourcePoint As PointD)
-        Me = New ExtendedPointDetails
         SourcePoint = NewSourcePoint
         LinkedComponents = New Generic.List(Of PolygonComponentParing)
         IsVertex = False
@@ -42,9 +38,8 @@ End Structure
 ''' </summary>
 Public Structure PolygonComponentParing
     Public Polygon As AAdvacnedDrawingParametric
-    Public Component As WeltaRia.PKInterface.IComponent
-    Public Sub New(ByVal NewPolygon As AAdvacnedDrawingParametric, ByVal NewComponent As WeltaRia.PKInterface.IComponent)
-        Me = New PolygonComponentParing
+    Public Component As IComponent
+    Public Sub New(ByVal NewPolygon As AAdvacnedDrawingParametric, ByVal NewComponent As IComponent)
         Polygon = NewPolygon
         Component = NewComponent
     End Sub

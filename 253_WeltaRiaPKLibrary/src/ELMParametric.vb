@@ -245,17 +245,17 @@ Public Class ELMParametric
 #End Region
 
 #Region " Shape Manipulation Functions "
-    Public Overrides Sub Rotate(ByVal PivotPoint As Common.PointD, ByVal Radians As Double)
+    Public Overrides Sub Rotate(ByVal PivotPoint As PointD, ByVal Radians As Double)
         ' A zero angle returns before any work, leaving RotationAngle unchanged.
         If MathHelpers.AngleIsZero(Radians, True) Then Exit Sub
 
         Dim PivotPF As PointF = PivotPoint.GeneratePointF()
 
 
-        For Each objComponent As Common.IComponent In Me.Components
+        For Each objComponent As IComponent In Me.Components
             objComponent.Rotate(PivotPoint, Radians)
         Next
-        For Each objComponent As Common.IComponent In Me.ExtraDetails
+        For Each objComponent As IComponent In Me.ExtraDetails
             objComponent.Rotate(PivotPoint, Radians)
         Next
 
@@ -313,14 +313,14 @@ Public Class ELMParametric
         RecalcuatePropertiesFromComponents()
     End Sub
 
-    Public Overrides Sub Translate(ByVal ReferencePoint As Common.PointD, ByVal DestinationPoint As Common.PointD)
+    Public Overrides Sub Translate(ByVal ReferencePoint As PointD, ByVal DestinationPoint As PointD)
         ' Equal points mean no movement, so nothing is changed.
         If MathHelpers.PointsAreEqual(ReferencePoint, DestinationPoint) Then Exit Sub
 
-        For Each objComponent As Common.IComponent In Me.Components
+        For Each objComponent As IComponent In Me.Components
             objComponent.Translate(ReferencePoint, DestinationPoint)
         Next
-        For Each objComponent As Common.IComponent In Me.ExtraDetails
+        For Each objComponent As IComponent In Me.ExtraDetails
             objComponent.Translate(ReferencePoint, DestinationPoint)
         Next
 
@@ -432,9 +432,9 @@ Public Class ELMParametric
 #End Region
 
 #Region " Line Extension Functions "
-    Public Overrides ReadOnly Property ELMType() As Common.Enumerations.ELMParametricTypes
+    Public Overrides ReadOnly Property ELMType() As ELMParametricTypes
         Get
-            Return Common.Enumerations.ELMParametricTypes.Standard
+            Return ELMParametricTypes.Standard
         End Get
     End Property
 

@@ -122,7 +122,7 @@ Public Class EdsDoorAdp
 
         If AssignedWindow IsNot Nothing Then
 
-            Dim iq As Question = AssignedWindow.QuestionGroups.FindQuestion(Nothing)
+            Dim iq As Question = AssignedWindow.QuestionGroups.FindQuestion(CStr(Nothing))
 
             ' Prefit color is bound only when the lookup returns a question. Otherwise it stays at
             ' its default.
@@ -526,6 +526,13 @@ Public Class EdsDoorAdp
     ''' </summary>
     ''' <value>Gets the table of questions to params</value>
     ''' <remarks>Key is the question name</remarks>
+    ' The frame offset questions whose answers feed the frame's offset and thickness parameters (missing from the
+    ' first commit; named as those parameters).
+    Private Const QFrameSillOffset As String = "Frame Sill Offset"
+    Private Const QFrameHeadOffset As String = "Frame Head Offset"
+    Private Const QFrameLeftSideOffset As String = "Frame Left Side Offset"
+    Private Const QFrameRightSideOffset As String = "Frame Right Side Offset"
+
     Private ReadOnly Property QuestionNameToParamName() As Dictionary(Of String, List(Of Tuple(Of String, Boolean)))
         Get
             ' The table is built once on first access. Question names read here are not re-read

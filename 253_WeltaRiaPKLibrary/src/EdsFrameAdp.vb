@@ -160,12 +160,12 @@ Public Class EdsFrameAdp
 #End Region
 
 #Region " Methods "
-    Public Overrides Sub Recalculate(ByVal RecalculationSource As WeltaRia.PKLibrary.AAdvacnedDrawingParametric, ByVal LastRecalculationSource As WeltaRia.PKLibrary.AAdvacnedDrawingParametric, ByVal RecalculationDirection As WeltaRia.Primes.RecalculationDirections)
+    Public Overrides Sub Recalculate(ByVal RecalculationSource As WeltaRia.PKLibrary.AAdvacnedDrawingParametric, ByVal LastRecalculationSource As WeltaRia.PKLibrary.AAdvacnedDrawingParametric, ByVal RecalculationDirection As RecalculationDirections)
 
         If HistoryEnabled Then AddPkLogEntry(CreatePkLogEntry(Me.GetType().Name.ToString, RecalculationDirection.ToString, "Recalculate"))
 
         Select Case RecalculationDirection
-            Case Primes.RecalculationDirections.FromParent
+            Case RecalculationDirections.FromParent
                 If ParentADP IsNot Nothing AndAlso Units.Count > 0 Then
                     'Primary stack
                     Dim InsideItem As AAdvacnedDrawingParametric = Nothing
@@ -175,7 +175,7 @@ Public Class EdsFrameAdp
                         InsideItem = Units(Index)
                         InsideItem.StartX = PositionPointer
                         InsideItem.StartY = YPosition
-                        InsideItem.Recalculate(Me, RecalculationSource, Primes.RecalculationDirections.FromParent)
+                        InsideItem.Recalculate(Me, RecalculationSource, RecalculationDirections.FromParent)
                         'If Using transom in frame then just copy the dimesions to ensure proper gapping.
                         If UnitsAreTransoms AndAlso InsideItem.Shape <> ExtendedShapes.Rectangle Then
                             SimpleCopyFromExisting(InsideItem)
@@ -191,7 +191,7 @@ Public Class EdsFrameAdp
                             InsideItem = Mulls(Index)
                             InsideItem.StartX = PositionPointer
                             InsideItem.StartY = YPosition
-                            InsideItem.Recalculate(Me, RecalculationSource, Primes.RecalculationDirections.FromParent)
+                            InsideItem.Recalculate(Me, RecalculationSource, RecalculationDirections.FromParent)
                             PositionPointer = InsideItem.StartX + InsideItem.Width
                             SetMullDrawingSettings(InsideItem, True)
                         End If
@@ -304,7 +304,7 @@ Public Class EdsFrameAdp
             ' Intermediate items are inset vertically by the door frame offsets.
             II.StartY = StartY + DoorFrameOffsets.BottomOffset
             II.Height = Height - DoorFrameOffsets.HeightOffset
-            II.Recalculate(Me, Nothing, Primes.RecalculationDirections.FromParent)
+            II.Recalculate(Me, Nothing, RecalculationDirections.FromParent)
             ' Intermediate items are drawn only when the frame is drawn as surround sides.
             II.DrawParametric = (Me.FrameDrawingVersion = FrameDrawingVersions.SurroundSides)
             II.DrawingSettings.LayerName = DrawingSettings.LayerName
@@ -438,6 +438,9 @@ Public Class EdsFrameAdp
         ''' Indicates that the frame will be four panels which are configurable in regard to shape and offsets
         ''' </summary>
         SurroundSides = 1
+        ' Members the PK libraries name (appended).
+        V1 = 6
+        VX = 7
     End Enum
 #End Region
 

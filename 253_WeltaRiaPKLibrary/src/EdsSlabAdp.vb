@@ -22,12 +22,12 @@ Public Class EdsSlabAdp
     End Sub
 
 #Region "Shapes"
-    Public Overrides Property Shape As CommonLibrary.ExtendedShapes
+    Public Overrides Property Shape As ExtendedShapes
         Get
             Return MyBase.Shape
         End Get
 
-        Set(ByVal value As CommonLibrary.ExtendedShapes)
+        Set(ByVal value As ExtendedShapes)
             ' Rectangle is the only supported shape. Any other value throws
             ' NotImplementedException, so the base Shape is never left holding an unsupported
             ' shape.
@@ -98,15 +98,15 @@ Public Class EdsSlabAdp
 #Region "Clean Up Properties"
     Private Function GetSlabWidth(ByVal nominal As Double, ByVal includePrefit As Boolean) As Double
         ' With a nominal of 36 and a WidthOffset of 0.25, the slab width is 35.75.
-        Return (nominal - CalculationSpecifications(includePrefit).WidthOffset)
+        Return (nominal - CalculationSpecifications.NominalToSlab(includePrefit).WidthOffset)
     End Function
     Private Function GetSlabHeight(ByVal nominal As Double, ByVal includePrefit As Boolean) As Double
-        Return (nominal - CalculationSpecifications(includePrefit).HeightOffset)
+        Return (nominal - CalculationSpecifications.NominalToSlab(includePrefit).HeightOffset)
     End Function
 #End Region
 
 #Region "Recalculate"
-    Public Overrides Sub Recalculate(RecalculationSource As AAdvacnedDrawingParametric, LastRecalculationSource As AAdvacnedDrawingParametric, RecalculationDirection As Enumerations.RecalculationDirections)
+    Public Overrides Sub Recalculate(RecalculationSource As AAdvacnedDrawingParametric, LastRecalculationSource As AAdvacnedDrawingParametric, RecalculationDirection As RecalculationDirections)
         If HistoryEnabled Then
             AddPkLogEntry(CreatePkLogEntry(Me.GetType.Name.ToString, RecalculationDirection.ToString, "Recalculate"))
         End If
@@ -197,7 +197,7 @@ Public Class EdsSlabAdp
         Dim ptySubUnitNbrNullable As System.Nullable(Of Integer)
         If SlabNumber = 1 Then
             SlabDoor = Nothing
-            Question = wndToFilter.QuestionGroups.FindQuestion(Nothing, SlabDoor)
+            Question = wndToFilter.QuestionGroups.FindQuestion(CStr(Nothing), SlabDoor)
             If Question IsNot Nothing Then
                 Question.Visible = False
                 If wndToFilter.ParadigmPlusAppConfig.CanViewQAScriptHistory Then
@@ -543,7 +543,7 @@ Public Class EdsSlabAdp
             NominalHeight = srcAdp.NominalHeight
         End If
     End Sub
-    Public Overrides Function GetChildADPs(ByVal searchRecursively As Boolean) As WeltaRia.AAdvacnedDrawingParametric()
+    Public Overrides Function GetChildADPs(ByVal searchRecursively As Boolean) As AAdvacnedDrawingParametric()
         ' The prefit is appended after the base children. A recursive search also adds the
         ' prefit's own descendants.
         Dim childAdps As New List(Of AAdvacnedDrawingParametric)(MyBase.GetChildADPs(searchRecursively))
@@ -580,7 +580,7 @@ Public Class ImageAdorner
 
     Public Overrides Sub Recalculate(RecalculationSource As AAdvacnedDrawingParametric, _
                                      LastRecalculationSource As AAdvacnedDrawingParametric, _
-                                     RecalculationDirection As Enumerations.RecalculationDirections)
+                                     RecalculationDirection As RecalculationDirections)
         ' The outline is regenerated from the adorned ADP on each recalculation, so the image
         ' follows that ADP's current size and position.
         SimpleCopyFromExisting(AdorningADP.GenerateOffsetShape(AssignedOffsetSettings))
@@ -597,8 +597,8 @@ Public Class ImageAdorner
         Return MyBase.DrawMeLayers(oALLayers)
     End Function
 
-    Protected Overrides Function GetClonedInstance(ByVal SourceAdorningADP As WeltaRia.AAdvacnedDrawingParametric) _
-        As WeltaRia.AAdvacnedDrawingParametric
+    Protected Overrides Function GetClonedInstance(ByVal SourceAdorningADP As AAdvacnedDrawingParametric) _
+        As AAdvacnedDrawingParametric
 
         ' The clone is bound to the ADP it is being cloned for, not to this adorner's ADP.
         Return New ImageAdorner(SourceAdorningADP)

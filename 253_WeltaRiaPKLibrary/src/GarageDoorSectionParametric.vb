@@ -125,7 +125,7 @@ Public Class GarageDoorSectionParametric
         If oQuestion IsNot Nothing AndAlso oQuestion.QuestionType <> QuestionTypes.Int Then Throw New InvalidOperationException(String.Format(MessageQuestionTypeFormat, "Number of Panels", QuestionTypes.Int))
         _standardQuestionForCustom.Add(SyncKey.NumberOfPanels, oQuestion)
 
-        oQuestion = oGroup.Questions(Nothing)
+        oQuestion = oGroup.Questions(CStr(Nothing))
         If oQuestion IsNot Nothing Then
             If oQuestion.QuestionType <> QuestionTypes.NumericCustomSizing Then Throw New InvalidOperationException(String.Format(MessageQuestionTypeFormat, Nothing, QuestionTypes.NumericCustomSizing))
             PropertyToQuestion.Add(SerialSectionNumber, oQuestion)

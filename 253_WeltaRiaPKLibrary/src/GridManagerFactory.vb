@@ -8,5 +8,5 @@ Imports WeltaRia
 ''' Adds nothing of its own; all behaviour comes from Grid.AGridManagerFactory.
 ''' </summary>
 Public Class GridManagerFactory
-    Inherits Grid.AGridManagerFactory
+    Inherits AGridManagerFactory
 End Class

@@ -355,11 +355,11 @@ Public Class GrooveAdorner
             oVectorA.GenerateFromStartPointEndPoint(oLine.StartPoint, oLine.EndPoint)
             ' The two vectors sit at right angles to the guide, half the thickness each way. A
             ' thickness of 0.5 puts the long edges 0.25 to either side.
-            oVectorA.GenerateFromMagnitudeAndDirection(CalculationSpecifications.GrooveThickness / 2, oVectorA.Direction + MathConstants.HALFPI)
+            oVectorA.GenerateFromMagnitudeAndDirection(CalculationSpecifications.GrooveThickness / 2, oVectorA.Direction + HalfPI)
 
             Dim oVectorB As New VectorComponent()
             oVectorB.GenerateFromStartPointEndPoint(oLine.StartPoint, oLine.EndPoint)
-            oVectorB.GenerateFromMagnitudeAndDirection(CalculationSpecifications.GrooveThickness / 2, oVectorB.Direction - MathConstants.HALFPI)
+            oVectorB.GenerateFromMagnitudeAndDirection(CalculationSpecifications.GrooveThickness / 2, oVectorB.Direction - HalfPI)
 
             'Now Get the intersecting ADP --- break object out here
             Dim oGroove As New GeneralShapeParametric()

@@ -41,4 +41,9 @@ Public Interface IEDMLElement
     ''' child's GetChildModels.
     ''' </summary>
     Function GetChildModels() As List(Of IEDMLElement)
+    ' Members its implementers implement (missing from the first commit's declaration).
+    Property ConnectionPoints As Dictionary(Of String, PointD)
+    Property BaseConnectionPoints As Dictionary(Of String, PointD)
+    Function GetLeftMostChild() As AAdvacnedDrawingParametric
+    Function GetRightMostChild() As AAdvacnedDrawingParametric
 End Interface

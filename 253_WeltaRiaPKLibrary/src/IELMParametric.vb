@@ -9,4 +9,17 @@ Public Interface IELMParametric
     ''' <returns></returns>
     ''' <remarks></remarks>
     ReadOnly Property ELMType() As ELMParametricTypes
+    ' Members its implementers implement (missing from the first commit's declaration).
+    Property EndingItems() As System.Collections.Generic.List(Of AELMParametric)
+    Property Length() As Double
+    Property Thickness() As Double
+    Function GetBaseStartingItems() As System.Collections.Generic.List(Of AELMParametric)
+    Function GetBaseEndingItems() As System.Collections.Generic.List(Of AELMParametric)
+    Function GetAllConnectionPoints() As System.Collections.Generic.List(Of System.Collections.Generic.KeyValuePair(Of String, PointD))
+    Function GetAllUnusedConnectionPoints() As System.Collections.Generic.List(Of System.Collections.Generic.KeyValuePair(Of String, PointD))
+    Sub SwapStartingEndingItems()
+    Function GetAbsoluteRotationalAngle() As Double
+    Property ParentELMParametric() As AELMParametric
+    Property RotationAngle() As Double
+    Property StartingItems() As System.Collections.Generic.List(Of AELMParametric)
 End Interface

@@ -39,4 +39,6 @@ Public Interface IMeasurementInfo
     ''' </summary>
     Function LoadSerialization(ByVal ADPNode As XmlNode, ByVal CheckPKUpdate As Boolean) As String
 #End Region
+    ' Members its implementers implement (missing from the first commit's declaration).
+    Property SizingMethodSetByUser() As Boolean
 End Interface

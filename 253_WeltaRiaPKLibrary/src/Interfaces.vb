@@ -79,6 +79,8 @@ Public Interface IADPDrawingDetail
     ''' Takes the ADP's XmlNode and returns a String, like the sync settings loader.
     ''' </summary>
     Function LoadSerialization(ByVal ADPNode As XmlNode, ByVal CheckPKUpdate As Boolean) As String
+    ' Members its implementers implement (missing from the first commit's declaration).
+    Function LoadCustomSerialization(SourceNode As XmlNode, FoundStandardValue As String, CheckPKUpdate As Boolean) As String
 
 
 End Interface
@@ -258,6 +260,85 @@ Public Interface IAdvancedDrawingParametric
     ''' <returns></returns>
     ''' <remarks></remarks>
     Function DrawMeLayers(ByRef oALLayers As ArrayList) As ArrayList
+    ' Members its implementers implement (missing from the first commit's declaration).
+    Property HeadRadius() As Double
+    Property HeadMinorRadius() As Double
+    Property HeadMajorRadius() As Double
+    Property SillRadius() As Double
+    Property SillMinorRadius() As Double
+    Property SillMajorRadius() As Double
+    Property SubMajorAxis() As Double
+    Property SubMinorAxis() As Double
+    Property HorizontalDistance() As Double
+    Property FaceDimension() As Double
+    Property VerticalFaceDimension() As Double
+    Property HorizontalFaceDimension() As Double
+    Property InsideFaceDimension() As Double
+    Property FaceLocation() As Double
+    Property PitchAngle() As Double
+    Property ID() As Guid
+    Property AutoCalculateShape() As Boolean
+    Property HoldSize() As Boolean
+    Property HoldLocation() As Boolean
+    Property ParentParametric() As AContainerParametric
+    Property ParentADP() As AAdvacnedDrawingParametric
+    Property AssignedOffsetSettings() As OffsetSettings
+    Property FillStyle() As DorroTo.RenderControl.Primes.PrimeFill
+    Property CloseShape() As Boolean
+    Property AssignedWindow() As AWindow
+    ReadOnly Property AssignedWindowID As Guid
+    Property AssignedWindowset() As WeltaRia.AWindowset
+    ReadOnly Property AssignedWindowsetID As Guid
+    Property AssignedWindowGroup() As WeltaRia.AWindowGroup
+    ReadOnly Property AssignedType() As ADPAssignedItemTypes
+    Property AddReportingLayers() As Boolean
+    ReadOnly Property IsContainerParametric() As Boolean
+    ReadOnly Property ContainerType() As ContainerParametricTypes
+    ReadOnly Property SubUnitType As SubUnitTypes
+    Property ShapeLookupList() As TwoDimensionalShapeMetadataLists
+    Property CalculationSpecifications() As ACalculationSpecification
+    Property DrawChildrenParametrics() As Boolean
+    Property GeneralOrientation() As GeneralOrientations
+    Property DrawOrder() As Integer
+    Property Adorners As Dictionary(Of String, AADPAdorner)
+    ReadOnly Property DrawingDetails As Dictionary(Of String, AADPDrawingDetail)
+    ReadOnly Property ParentType As ParentADPTypes
+    Property SyncingEnabled() As Boolean
+    Property SubUnitCreationAttributes() As ADPSubUnitCreationAttributes
+    ReadOnly Property PropertyToDrawing As HashSet(Of String)
+    Function DrawComponentBreakout() As ArrayList
+    Function DrawComponentBreakout(ByRef XLocation As Double, ByRef YLocation As Double) As ArrayList
+    Function DrawComponentBreakout(DrawReporting As Boolean, ReportingSettings As StandardDimensionReportingLocations) As ArrayList
+    Function DrawComponentBreakout(ByRef XLocation As Double, ByRef YLocation As Double, DrawReporting As Boolean, ReportingSettings As StandardDimensionReportingLocations) As ArrayList
+    Function DrawAdorners() As ArrayList
+    Function DrawDrawingDetails() As ArrayList
+    Function DrawDimensionReports(ReportLocations As StandardDimensionReportingLocations) As System.Collections.ArrayList
+    Sub RecalculateAdorners()
+    Sub FilterAssignedQuestions()
+    Function IsMeasurementInfoAvailable(SourceMeasurementType As ExtendedMeasurementTypes) As Boolean
+    Function GetMeasurementInfo(SourceMeasurementType As ExtendedMeasurementTypes) As WeltaRia.PKLibrary.IMeasurementInfo
+    Function SetMeasurementInfo(SourceMeasurementType As WeltaRia.PKLibrary.ExtendedMeasurementTypes, SourceInfo As IMeasurementInfo) As Boolean
+    Sub SetMeasurementSizingMethod(SourceMeasurementType As WeltaRia.PKLibrary.ExtendedMeasurementTypes, SizingMethod As WeltaRia.PKLibrary.MeasurementSizingMethods, Reason As WeltaRia.PKLibrary.MeasurementSizingMethodReasons)
+    Function GetMeasurementSizingMethod(SourceMeasurementType As ExtendedMeasurementTypes) As MeasurementSizingMethods
+    Function GetMeasurementSizingMethodReason(SourceMeasurementType As ExtendedMeasurementTypes) As MeasurementSizingMethodReasons
+    Function AllowChildSizingMethodChange(sourceADP As AAdvacnedDrawingParametric, lastSourceADP As AAdvacnedDrawingParametric, measurement As ExtendedMeasurementTypes, newSizingMethod As MeasurementSizingMethods, changeIfUserSpecified As Boolean, output As List(Of AAdvacnedDrawingParametric)) As Boolean
+    Function AllowParentChangeMySizingMethod(sourceADP As AAdvacnedDrawingParametric, lastSourceADP As AAdvacnedDrawingParametric, measurement As ExtendedMeasurementTypes, newSizingMethod As MeasurementSizingMethods, changeIfUserSpecified As Boolean, output As List(Of AAdvacnedDrawingParametric)) As Boolean
+    Sub Translate(ReferencePoint As PointD, DestinationPoint As PointD)
+    Function GetScaledComponents(WidthScaleFactor As Double, HeightScaleFactor As Double) As IComponent()
+    Function GetTranslatedComponents(XOffset As Double, YOffset As Double) As IComponent()
+    Function GetReversedComponents() As IComponent()
+    Function IsPointInside(SourcePoint As PointD) As Boolean
+    Function IsClosedShape() As Boolean
+    Function CorrectApproximationErrors(Tolerance As Double, CheckRecursively As Boolean) As Boolean
+    Function IsMeasurementValid(mt As ExtendedMeasurementTypes) As Boolean
+    Sub UpdateWindow(SourceWindow As AWindow)
+    Sub UpdateWindowset(SourceWindowset As AWindowset)
+    Sub GenerateFromWindowlist(SourceWindowlist As List(Of AWindow))
+    Function SyncToAssigned() As Boolean
+    Function GetChangedQuestionSubADP(ChangedQuestion As Question) As AAdvacnedDrawingParametric
+    Function GenerateComponentsFromShape() As Boolean
+    Function GenerateComponentsFromShape(SourceShape As ExtendedShapes) As Boolean
+    Function GenerateComponentsFromShape(SourceShape As ExtendedShapes, RecalculateProperties As Boolean) As Boolean
 End Interface
 
 ''' <summary>
@@ -270,4 +351,6 @@ Public Interface IADPAdorner
     ''' Read-only here, so the adorned ADP cannot be reassigned through this interface.
     ''' </summary>
     ReadOnly Property AdorningADP As AAdvacnedDrawingParametric
+    ' Members its implementers implement (missing from the first commit's declaration).
+    Function Clone(SourceAdorningADP As AAdvacnedDrawingParametric) As AAdvacnedDrawingParametric
 End Interface

@@ -55,6 +55,19 @@ Public Class LineComponent
     ''' Angle uses the same units as VectorComponent directions, which are radians elsewhere in
     ''' this class. This constructor leaves color, ID and location at their defaults.
     ''' </summary>
+    ''' <summary>
+    ''' A line that goes on from where PreviousComponent ends (the shapes build their outlines so, side by side). Missing
+    ''' from the first commit; written from its callers.
+    ''' </summary>
+    Public Sub New(ByVal PreviousComponent As IComponent, ByVal NewEndPoint As PointD, ByVal NewComponentLocation As ComponentLocations, Optional ByVal KeepColorWhenSelected As Boolean = False)
+        Me.New(PreviousComponent.EndPoint, NewEndPoint, NewComponentLocation, KeepColorWhenSelected)
+    End Sub
+
+    ''' <summary>A copy of a line component (AAdvacnedDrawingParametric copies the components it intersects). Missing from the first commit.</summary>
+    Public Sub New(ByVal SourceComponent As IComponent)
+        Me.New(SourceComponent.StartPoint, SourceComponent.EndPoint, SourceComponent.ComponentLocation)
+    End Sub
+
     Public Sub New(ByVal NewStartPoint As PointD, ByVal Length As Double, ByVal Angle As Double)
         Dim Vector As New VectorComponent
         Vector.GenerateFromMagnitudeAndDirection(Length, Angle)
@@ -292,7 +305,7 @@ Public Class LineComponent
             End If
         End If
     End Function
-    Public Function GetFacing() As WeltaRia.FacingTypes
+    Public Function GetFacing() As WeltaRia.FacingTypes Implements IComponent.GetFacing
         If Me.GetLineOrientation = LineComponentOrientations.Sloped Then
             If Me.SlopeValue > 0 Then
                 Return WeltaRia.FacingTypes.Negative
@@ -446,7 +459,7 @@ Public Class LineComponent
         End Select
         Return l
     End Function
-    Public Function GetIntersectionPoints(ByVal CompairComponents() As IComponent) As System.Collections.Generic.List(Of PointD)
+    Public Function GetIntersectionPoints(ByVal CompairComponents() As IComponent) As System.Collections.Generic.List(Of PointD) Implements IComponent.GetIntersectionPoints
         ' Results are concatenated per component. A point shared by several components appears
         ' once for each of them.
         Dim l As New System.Collections.Generic.List(Of PointD)(3 * CompairComponents.Length)
@@ -457,7 +470,7 @@ Public Class LineComponent
 
         Return l
     End Function
-    Public Function IsPointOnLine(ByVal SourcePoint As PointD) As Boolean
+    Public Function IsPointOnLine(ByVal SourcePoint As PointD) As Boolean Implements IComponent.IsPointOnLine
         Dim Distance As Double
         If SharedLibrary.MathHelpers.PointsAreEqual(Me.StartPoint, SourcePoint) Or SharedLibrary.MathHelpers.PointsAreEqual(Me.EndPoint, SourcePoint) Then
             Return True
@@ -516,17 +529,17 @@ Public Class LineComponent
         End If
         Return False
     End Function
-    Public Function GetVector() As VectorComponent Implements IComponent.GetVector 'So I can convert to a vector and do any stuff to it that I want
+    Public Function GetVector() As VectorComponent 'So I can convert to a vector and do any stuff to it that I want
         Dim NewLineVector As New VectorComponent
         NewLineVector.GenerateFromStartPointEndPoint(Me.StartPoint, Me.EndPoint)
         Return NewLineVector
     End Function
-    Public ReadOnly Property Direction() As Double Implements IComponent.Direction
+    Public ReadOnly Property Direction() As Double
         Get
             Return PKLibrary.VectorComponent.GetDirection(Me.StartPoint, Me.EndPoint)
         End Get
     End Property
-    Public ReadOnly Property AbsoluteDirection() As Double Implements IComponent.AbsoluteDirection
+    Public ReadOnly Property AbsoluteDirection() As Double
         Get
             Return PKLibrary.VectorComponent.GetAbsoluteDirection(Me.StartPoint, Me.EndPoint)
         End Get
@@ -534,7 +547,7 @@ Public Class LineComponent
     Public Function GetTransformedComponent(ByVal ConversionMatrix As Matrix) As IComponent Implements IComponent.GetTransformedComponent
         Return Me.GetTransformedComponent(ConversionMatrix, False)
     End Function
-    Public Function GetTransformedComponent(ByVal ConversionMatrix As Matrix, ByVal FlipMatrix As Boolean) As IComponent
+    Public Function GetTransformedComponent(ByVal ConversionMatrix As Matrix, ByVal FlipMatrix As Boolean) As IComponent Implements IComponent.GetTransformedComponent
         Dim CopyLineComponent As New LineComponent(Me)
         Dim Points(1) As PointF
         Points(0) = Me.StartPoint.GeneratePointF
@@ -548,7 +561,7 @@ Public Class LineComponent
 
         Return CopyLineComponent
     End Function
-    Public Function GetPerpendicularNormalComponent(ByVal Magnitude As Double, ByVal Offset As Double) As LineComponent
+    Public Function GetPerpendicularNormalComponent(ByVal Magnitude As Double, ByVal Offset As Double) As LineComponent Implements IComponent.GetPerpendicularNormalComponent
         Dim CurrentVector As VectorComponent = Me.GetVector
         Dim NormalVector As New VectorComponent
         Dim OffsetVector As New VectorComponent
@@ -565,13 +578,13 @@ Public Class LineComponent
         Return New LineComponent(NewStartPoint, NewEndPoint)
 
     End Function
-    Public Function GetXAMLPathString() As String
+    Public Function GetXAMLPathString() As String Implements IComponent.GetXAMLPathString
         ' Y is negated to suit XAML's downward Y axis. Invariant culture with F3 always writes
         ' '.' and three decimals, so (1.5, 2) gives "M 1.500,-2.000 L …". The trailing space
         ' lets path strings be concatenated.
         Return "M " & Me.StartX.ToString("F3", Globalization.CultureInfo.InvariantCulture) & "," & (Me.StartY * -1).ToString("F3", Globalization.CultureInfo.InvariantCulture) & " L " & Me.EndX.ToString("F3", Globalization.CultureInfo.InvariantCulture) & "," & (Me.EndY * -1).ToString("F3", Globalization.CultureInfo.InvariantCulture) & " "
     End Function
-    Public Function GetDXFPathString(ByVal LayerName As String) As String
+    Public Function GetDXFPathString(ByVal LayerName As String) As String Implements IComponent.GetDXFPathString
         Dim ACI As String
         Dim PathString As String
 
@@ -618,7 +631,7 @@ Public Class LineComponent
         Me.EndPoint = NewPont
         Return True
     End Function
-    Public Function ComponentsMatch(ByVal oCompareComponent As IComponent) As Boolean
+    Public Function ComponentsMatch(ByVal oCompareComponent As IComponent) As Boolean Implements IComponent.ComponentsMatch
         Dim bReturn As Boolean = False
 
         ' Comparing an instance with itself returns False.
@@ -829,6 +842,9 @@ Public Class LineComponent
         PositiveXNegativeY
         NegativeXPostiveY
         NegativeXNegativeY
+        ' Members the PK libraries name (appended).
+        Negative = 7
+        Positive = 8
     End Enum
     Public Enum LineComponentOrientations
         NotSpecified

@@ -8,4 +8,8 @@ Public Enum LouverMaterials
     ''' </summary>
     Glass
     Other
+    ' Members the PK libraries name (appended).
+    Louver = 6
+    Vinyl = 7
+    lmSolid = 8
 End Enum

@@ -11,4 +11,6 @@ Public Enum MeasurementSizingMethodReasons
     None
     Locked
     UserSpecified
+    ' Members the PK libraries name (appended).
+    UserProvidedSize = 2
 End Enum

@@ -10,4 +10,8 @@ Public Enum MeasurementSizingMethods
     Standard
     Fixed
     Proportional
+    ' Members the PK libraries name (appended).
+    Forced = 8
+    FrameMinusOpening = 9
+    PercentFixed = 10
 End Enum

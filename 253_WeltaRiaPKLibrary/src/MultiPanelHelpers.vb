@@ -182,6 +182,8 @@ Public Class MultiPanelHelpers
 		None
 		EqualGlass
 		EqualPanel
+	    ' Members the PK libraries name (appended).
+	    GlassWidth = 5
 	End Enum
 
 	Public Enum PocketLocations

@@ -6,7 +6,7 @@ Imports DorroTo.RenderControl.Primes
 Imports DorroTo.RenderControl.Primes.DrawRegion
 Imports WeltaRia
 Imports WeltaRia.PKLibrary.PkGeometry
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
 
 ''' <summary>
 ''' One arc held as center, radius, and start and end angles in radians. Start and end points,
@@ -70,6 +70,15 @@ Public Class RadiusComponent
     BR_TR_QuadrantSegment
     BR_TR_TL_QuadrantSegment
     BR_TR_TL_BL_QuadrantSegment
+      ' Members the PK libraries name (appended).
+      Left = 31
+      LowerLeft = 32
+      Top = 33
+      TopLeft = 34
+      TopRight = 35
+      Up = 36
+      UpperLeft = 37
+      UpperRight = 38
   End Enum
 
   Enum CircleQuadrants
@@ -112,6 +121,13 @@ Public Class RadiusComponent
     Me.New(NewRadius, NewCenterPoint, NewComponentLocation)
     StartAngle = NewStartAngle
     EndAngle = NewEndAngle
+  End Sub
+
+  ''' <summary>A copy of a radius component (AAdvacnedDrawingParametric copies the components it intersects). Missing from the first commit.</summary>
+  Public Sub New(ByVal SourceComponent As IComponent)
+    Me.New(DirectCast(SourceComponent, RadiusComponent).Radius, DirectCast(SourceComponent, RadiusComponent).CenterPoint,
+           DirectCast(SourceComponent, RadiusComponent).StartAngle, DirectCast(SourceComponent, RadiusComponent).EndAngle,
+           SourceComponent.ComponentLocation)
   End Sub
 
   Public Sub New(ByVal NewRadius As Double, ByVal NewCenterPoint As PointD)
@@ -257,7 +273,7 @@ Public Class RadiusComponent
 #Region "Conversion Support Methods"
   Public Function GeneratePrime() As DrawArc
     ' Angles go out in degrees. Line width and style come from the public defaults.
-    Dim clsNewArc = New DrawArc(CenterPoint.X, CenterPoint.Y, Me.Radius, PrimeHelper.ConvertRadiansToDegrees(Me.StartAngle), PrimeHelper.ConvertRadiansToDegrees(Me.EndAngle), DefaultPrimeLineWidth, Color, DefaultPrimeLineStyle)
+    Dim clsNewArc = New DrawArc(CSng(CenterPoint.X), CSng(CenterPoint.Y), CSng(Me.Radius), CSng(PrimeHelper.ConvertRadiansToDegrees(Me.StartAngle)), CSng(PrimeHelper.ConvertRadiansToDegrees(Me.EndAngle)), CSng(DefaultPrimeLineWidth), Color, DefaultPrimeLineStyle)
     clsNewArc.KeepColorWhenSelected = bKeepColorWhenSelected
     Return clsNewArc
   End Function
@@ -558,7 +574,7 @@ Public Class RadiusComponent
   ''' them and re-adds the old sweep, so radius and sweep are unchanged. The points pass through
   ''' PointF, so coordinates drop to single precision.
   ''' </summary>
-  Public Sub Rotate(ByVal pivotPoint As PointD, ByVal radians As Double)
+  Public Sub Rotate(ByVal pivotPoint As PointD, ByVal radians As Double) Implements IComponent.Rotate
     Dim knewStartPoint As New PointD(StartPoint.X, StartPoint.Y)
     Dim knewEndPoint As New PointD(EndPoint.X, EndPoint.Y)
     Dim knewCenterPoint As New PointD(CenterPoint.X, CenterPoint.Y)
@@ -585,7 +601,7 @@ Public Class RadiusComponent
   ''' Only the center moves, by the vector from referencePoint to destinationPoint. The angles are
   ''' kept, so the whole arc shifts with the center.
   ''' </summary>
-  Public Sub Translate(ByVal referencePoint As PointD, ByVal destinationPoint As PointD)
+  Public Sub Translate(ByVal referencePoint As PointD, ByVal destinationPoint As PointD) Implements IComponent.Translate
     Dim vectorVertical As New VectorComponent
     vectorVertical.GenerateFromStartPointEndPoint(referencePoint, destinationPoint)
     CenterPoint = vectorVertical.GetDestinationPoint(CenterPoint)
@@ -596,7 +612,7 @@ Public Class RadiusComponent
   ''' reflects the center across referencePoint's y and negates the sweep. The start point setter
   ''' measures from the current center, so it has to run before the center moves.
   ''' </summary>
-  Public Sub FlipVertically(ByVal referencePoint As PointD)
+  Public Sub FlipVertically(ByVal referencePoint As PointD) Implements IComponent.FlipVertically
     Dim oldSweepAngle As Double = SweepAngle
     'Flip start and end points
     StartPoint = New PointD(StartPoint.X, StartPoint.Y + ((CenterPoint.Y - StartPoint.Y) * 2))
@@ -612,7 +628,7 @@ Public Class RadiusComponent
   ''' Same steps as FlipVertically on the x axis. The start point must be set before the center
   ''' moves.
   ''' </summary>
-  Public Sub FlipHorizontally(ByVal referencePoint As PointD)
+  Public Sub FlipHorizontally(ByVal referencePoint As PointD) Implements IComponent.FlipHorizontally
     Dim oldSweepAngle As Double = SweepAngle
 
     'Flip start and end points
@@ -997,7 +1013,7 @@ Public Class RadiusComponent
   ' of the original computing value.  If no point they do
   ' not intersect or the values are within 0.001 inches of
   ' being tangent an empty list of doubles is returned.
-  Public Function GetIntersectionPoints(compareComponent As IComponent) As List(Of PointD)
+  Public Function GetIntersectionPoints(compareComponent As IComponent) As List(Of PointD) Implements IComponent.GetIntersectionPoints
     Dim vecLine As VectorComponent
     Dim intersectionPoints = New List(Of PointD)(2)
     Select Case compareComponent.ComponentType
@@ -1188,7 +1204,7 @@ Public Class RadiusComponent
   ''' Results are concatenated with no de-duplication across components. A point shared by two
   ''' compared pieces appears once for each.
   ''' </summary>
-  Public Function GetIntersectionPoints(compareComponents() As IComponent) As List(Of PointD)
+  Public Function GetIntersectionPoints(compareComponents() As IComponent) As List(Of PointD) Implements IComponent.GetIntersectionPoints
     Dim intesectionNodes As New List(Of PointD)(2 * compareComponents.Length)
     For Each component In compareComponents
       intesectionNodes.AddRange(GetIntersectionPoints(component))
@@ -1271,7 +1287,7 @@ Public Class RadiusComponent
 
   ' Returns a Bounds object for setting the bounds of
   ' a rectangle that will contain the arc.
-  Public Function GetBounds() As BoundsD Implements ISegment.GetBounds
+  Public Function GetBounds() As BoundsD
     ' Starts from the end points and widens to the full radius on each axis side the sweep
     ' crosses. Quadrant.First widens max x, Fifth min x, Third max y and Seventh min y.
     Dim regionArea As Quadrant = Angle.GetSweepQuadrants(StartAngle, EndAngle, 0.0001)

@@ -306,7 +306,7 @@ Public Class RatingRule
         sb.AppendFormat("{0}GroupID: '{1}'", vbTab, RatingGroupID).AppendLine()
         sb.AppendFormat("{0}TypeID: '{1}'", vbTab, RatingTypeID).AppendLine()
         ' Reading oRatingType here builds the type on first use.
-        sb.AppendFormat("{0}TypeName: '{1}'", vbTab, oRatingType.gz).AppendLine()
+        sb.AppendFormat("{0}TypeName: '{1}'", vbTab, oRatingType.RatingType).AppendLine()
         ' Zero and negative scores are left out of the text.
         If OverallRatingValue > 0.0F Then
             sb.AppendFormat("{0}Overall: '{1}'", vbTab, OverallRatingValue).AppendLine()

@@ -11,4 +11,6 @@ Public Enum RecalculationDirections
     FromParent
     FromChild
     FromSibling
+    ' Members the PK libraries name (appended).
+    Up = 7
 End Enum

@@ -88,7 +88,7 @@ Public Class RuleVariable
     ''' <param name="sQG">Question Group</param>
     ''' <param name="sQ">Question</param>
     ''' <remarks></remarks>
-    Public Sub New(ByVal sName As String, ByVal eType As RuleVariableTypes, ByVal sValue As String, ByVal eRuleSection As RuleSections, ByVal sQG As String, ByVal sQ As String)
+    Public Sub New(ByVal sName As String, ByVal eType As RuleVariableTypes, ByVal sValue As String, Optional ByVal eRuleSection As RuleSections = RuleSections.Condition, Optional ByVal sQG As String = "", Optional ByVal sQ As String = "")
         ' Group is passed before question (sQG, then sQ). Swapping the arguments at a call site
         ' still compiles and silently swaps the two values.
         m_sName = sName

@@ -29,6 +29,9 @@ Partial Public Class SharedLibrary
 
             CallToFrameQA
 
+            ' Members the PK libraries name (appended).
+            FrameCalls = 6
+            WidthHeightTipToTip = 7
         End Enum
 
         Public Shared Sub SplitDimensionByProductType(sourceWindowset As AWindowset, sourceWindow As AWindow, dimensionType As MeasurementTypes)

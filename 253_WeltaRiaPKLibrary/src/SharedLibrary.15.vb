@@ -51,7 +51,7 @@ Partial Public Class SharedLibrary
                     Dim PC As New Controls.RenderControl.Primes.PrimeContainer
                     ' When the ADP is used, its layers replace the frame layer.
                     If UseADPIfAvailable And Not oWin.ADP Is Nothing Then
-                        Dim ASP As New GeneralShapeParametric(oWin.ADP)
+                        Dim ASP As New GeneralShapeParametric(DirectCast(oWin.ADP, IAdvancedDrawingParametric))
                         For Each aLayer As Controls.RenderControl.Primes.LayerContainer In ASP.DrawMeLayers
                             PC.AddLayer(aLayer)
                         Next

@@ -182,6 +182,22 @@ Inherits VSAPKLibrary
             End If 'Check to see if there is an overall adp
         End Sub
 
+        ' The angular distance from an angle to the rightmost (cw), lowest (cx) and highest (cy) directions of a circle,
+        ' as GetArcWidthHeight measures its arcs' extreme points (missing from the first commit).
+        Private Shared Function cw(ByVal Angle As Double) As Double
+            Return AngularDistance(Angle, 0)
+        End Function
+        Private Shared Function cx(ByVal Angle As Double) As Double
+            Return AngularDistance(Angle, 3 * Math.PI / 2)
+        End Function
+        Private Shared Function cy(ByVal Angle As Double) As Double
+            Return AngularDistance(Angle, Math.PI / 2)
+        End Function
+        Private Shared Function AngularDistance(ByVal Angle As Double, ByVal Direction As Double) As Double
+            Dim d As Double = Math.Abs(Angle - Direction) Mod (2 * Math.PI)
+            Return Math.Min(d, 2 * Math.PI - d)
+        End Function
+
         ''' <summary>
         ''' Returns the axis-aligned bounding box of an arc from its centre, radius, start angle and
         ''' sweep, all angles in radians.

@@ -775,6 +775,10 @@ Partial Public Class SharedLibrary
     Partial Public Class MathHelpers
 
 #Region "Rounding Methods"
+        ' The angles the callers name MathHelpers.TwoPI and MathHelpers.HalfPI (as PkGeometry.Constants has them).
+        Public Const TwoPI As Double = Math.PI * 2
+        Public Const HalfPI As Double = Math.PI / 2
+
         Public Shared Function FixAproximationError(ByVal SourceValue As Double) As Double
             FixAproximationError = SourceValue
             ' A negative zero compares equal to 0, and the literal assigned here is positive zero,

@@ -858,7 +858,7 @@ Partial Public Class SharedLibrary
                 Return -1
             End Function
 
-            Public Shared Function MajorAndMinorRadiusIsFixedLocation(ByVal shape As WeltaRia.ExtendedShapes) As Boolean
+            Public Shared Function MajorAndMinorRadiusIsFixedLocation(ByVal shape As ExtendedShapes) As Boolean
                 Select Case shape
                     Case ExtendedShapes.Ellipse, _
                             ExtendedShapes.ExtendedEllipse, _

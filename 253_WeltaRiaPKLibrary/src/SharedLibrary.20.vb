@@ -202,6 +202,23 @@ Partial Public Class SharedLibrary
         Questions = 3
         Drawing = 4
         DimensionFiltering = 5
+        ' Members the PK libraries name (appended).
+        ADPSelected = 28
+        ADPSync = 29
+        All = 30
+        AllDimensions = 31
+        Any = 32
+        Dimension = 33
+        Force = 34
+        Geometry = 35
+        MeasSync = 36
+        Measurements = 37
+        Mull = 38
+        [Object] = 39
+        Shape = 40
+        Sizing = 41
+        TwoWay = 42
+        UEFSync = 43
     End Enum
 
     ''' <summary>
@@ -231,16 +248,25 @@ Partial Public Class SharedLibrary
         TopCenter = 8
         BottomCenter = 9
         Unknown = 10
+        ' Members the PK libraries name (appended).
+        BackGlass = 25
+        OverGlass = 26
+        Upper = 27
     End Enum
 
     Public Enum MetaLimitationTypes
         General = 0
         Custom = 1
+        ' Members the PK libraries name (appended).
+        Method_T = 5
     End Enum
 
     Public Enum NameTypes
         DisplayName = 0
         BackendName = 1
+        ' Members the PK libraries name (appended).
+        AnswerBackEndName = 6
+        Description = 7
     End Enum
 
     Public Enum QAHistoryActions
@@ -250,6 +276,82 @@ Partial Public Class SharedLibrary
         Hide = 3
         CustomCode = 4
         CustomAction = 5
+        ' Members the PK libraries name (appended).
+        AddValue = 87
+        Added = 88
+        AnswerInvisible = 89
+        AnswerNotVisible = 90
+        Answer_Visibility_Changed = 91
+        AutoCheck = 92
+        Change = 93
+        Cleared = 94
+        [Default] = 95
+        Default_Value = 96
+        Defaulted = 97
+        Deleted = 98
+        Disable = 99
+        Edited = 100
+        Enable = 101
+        Filtered = 102
+        FilteredAnswer = 103
+        FilteredAnswerList = 104
+        FilteredOut = 105
+        Filtering = 106
+        Freelock = 107
+        Hid = 108
+        Hidden = 109
+        HiddenOption = 110
+        HiddenQuestionAnswer = 111
+        HideAnswer = 112
+        HideOption = 113
+        HideQuestion = 114
+        Hiding = 115
+        HistoryLocked = 116
+        HistoryVisibility = 117
+        Invisible = 118
+        Made_Hidden = 119
+        Made_Not_Visible = 120
+        Made_Unavailable_for_Configuration = 121
+        MakeInvisible = 122
+        MakeVisible = 123
+        Make_Invisible = 124
+        Make_Visible = 125
+        MarkedNotVisibleDueToConditionNotMet = 126
+        MarkedVisibleDueToConditionMet = 127
+        Modified = 128
+        ModifyChoiceList = 129
+        Need_to_Review = 130
+        NotVisible = 131
+        Not_Visible = 132
+        OldValueShown = 133
+        Override = 134
+        Program_Change = 135
+        QAHistory_Hide = 136
+        QuestionAnswerHiddenByMasterFilterScript = 137
+        QuestionVisible = 138
+        RemovedApplication = 139
+        SetHidden = 140
+        SetInvisible = 141
+        SetVisibility = 142
+        SetVisible = 143
+        SetVisibleOrUnLocked = 144
+        SetVisible_False = 145
+        SetVisible_True = 146
+        ShowAnswer = 147
+        ShowOption = 148
+        ShowQuestion = 149
+        Showed = 150
+        Shown = 151
+        ShownDefault = 152
+        Unhide = 153
+        Unhiding = 154
+        Unlocked = 155
+        Updated = 156
+        View = 157
+        VisibilityFiltered = 158
+        Visible = 159
+        VisibleFalse = 160
+        VisibleTrue = 161
     End Enum
 
     ''' <summary>
@@ -300,6 +402,30 @@ Partial Public Class SharedLibrary
         MaxSashArea = 39
         MinSashUI = 40
         MaxSashUI = 41
+        ' Members the PK libraries name (appended).
+        MinSubUnitOverallHeight = 42
+        MaxSubUnitOverallHeight = 43
+        MinSubUnitFrameWidth = 44
+        MaxSubUnitFrameWidth = 45
+        MinSubUnitHeight = 46
+        MaxSubUnitHeight = 47
+        MinSubUnitSashWidth = 48
+        MaxSubUnitSashWidth = 49
+        MinSubUnitSashOverlap = 50
+        MaxSubUnitSashOverlap = 51
+        MinSubUnitMullionWidth = 52
+        MaxSubUnitMullionWidth = 53
+        MinSubUnitTransomWidth = 54
+        MaxSubUnitTransomWidth = 55
+        ' Members the PK libraries name (appended).
+        MaximumFrameHeight = 120
+        MaximumFrameWidth = 121
+        MaximumOverallFrameHeight = 122
+        MaximumOverallFrameWidth = 123
+        MinimumFrameHeight = 124
+        MinimumFrameWidth = 125
+        MinimumOverallFrameHeight = 126
+        MinimumOverallFrameWidth = 127
     End Enum
 
 End Class

@@ -47,16 +47,16 @@ Partial Public Class SharedLibrary
         Dim calcValue As Single = 0
 
         If (Not unit Is Nothing) Then
-            calcValue = CalculateDiagonalStandardLogic(unit.ParentCommon, unit, Nothing, dimset, PreRoundDir, PreRoundPrecision, PostRoundDir, PostRoundPrecision)
+            calcValue = VSALibrary.CalculateDiagonalStandardLogic(unit.ParentCommon, unit, Nothing, CType(dimset, PricingVariableDimensions), CType(PreRoundDir, RoundingDirectionsApplication), PreRoundPrecision, CType(PostRoundDir, RoundingDirectionsApplication), PostRoundPrecision)
         End If
 
         Return calcValue
     End Function
     Public Shared Function CalculateDiagonalGlass(ByVal glass As Glass, ByVal PreRoundDir As RoundingDirections, ByVal PreRoundPrecision As Single, ByVal PostRoundDir As RoundingDirections, ByVal PostRoundPrecision As Single) As Single
-        Return VSALibrary.CalculateDiagonalGlass(glass, PreRoundDir, PreRoundPrecision, PostRoundDir, PostRoundPrecision)
+        Return VSALibrary.CalculateDiagonalGlass(glass, CType(PreRoundDir, RoundingDirectionsApplication), PreRoundPrecision, CType(PostRoundDir, RoundingDirectionsApplication), PostRoundPrecision)
     End Function
     Public Shared Function CalculateDiagonalFrame(ByVal unit As AWindow, ByVal PreRoundDir As RoundingDirections, ByVal PreRoundPrecision As Single, ByVal PostRoundDir As RoundingDirections, ByVal PostRoundPrecision As Single) As Single
-        Return VSALibrary.CalculateDiagonalFrame(unit, PreRoundDir, PreRoundPrecision, PostRoundDir, PostRoundPrecision)
+        Return VSALibrary.CalculateDiagonalFrame(unit, CType(PreRoundDir, RoundingDirectionsApplication), PreRoundPrecision, CType(PostRoundDir, RoundingDirectionsApplication), PostRoundPrecision)
     End Function
     ''' <summary>
     ''' When no window group is found, width and height stay 0 and are still passed on for the
@@ -66,10 +66,10 @@ Partial Public Class SharedLibrary
         Dim width As Single = 0.0
         Dim height As Single = 0.0
         GetWindowGroupDimensions(m_common, width, height)
-        Return VSALibrary.CalculateDiagonalGeneral(width, height, PreRoundDir, PreRoundPrecision, PostRoundDir, PostRoundPrecision)
+        Return VSALibrary.CalculateDiagonalGeneral(width, height, CType(PreRoundDir, RoundingDirectionsApplication), PreRoundPrecision, CType(PostRoundDir, RoundingDirectionsApplication), PostRoundPrecision)
     End Function
     Public Shared Function CalculateDiagonalSash(ByVal unit As AWindow, ByVal PreRoundDir As RoundingDirections, ByVal PreRoundPrecision As Single, ByVal PostRoundDir As RoundingDirections, ByVal PostRoundPrecision As Single) As Single
-        Return VSALibrary.CalculateDiagonalSash(unit, PreRoundDir, PreRoundPrecision, PostRoundDir, PostRoundPrecision)
+        Return VSALibrary.CalculateDiagonalSash(unit, CType(PreRoundDir, RoundingDirectionsApplication), PreRoundPrecision, CType(PostRoundDir, RoundingDirectionsApplication), PostRoundPrecision)
     End Function
 
     Public Shared Function CalculateOtherCustomCalculation(ByVal unit As AWindow, ByVal glass As Glass, ByVal dimset As DimensionSets, ByVal PreRoundDir As RoundingDirections, ByVal PreRoundPrecision As Single, ByVal PostRoundDir As RoundingDirections, ByVal PostRoundPrecision As Single, ByVal BackendName As String) As Single
@@ -193,11 +193,11 @@ Partial Public Class SharedLibrary
         ' Shadows hides every base-class member named Round, so only these overloads are seen
         ' through SharedLibrary. Inside this class they are found before the imported
         ' System.Math.Round, which is why the calculations above pick them up.
-        Return CommonFunctions.RoundWithDirection(Input, Precision, Dir)
+        Return CSng(CommonFunctions.RoundWithDirection(Input, Precision, Dir))
     End Function
     Public Shared Shadows Function Round(ByVal Input As Single, ByVal Precision As Double, ByVal Dir As RoundingDirections) As Single
         ' CSng narrows the Double precision to Single before rounding.
-        Return CommonFunctions.RoundWithDirection(Input, CSng(Precision), Dir)
+        Return CSng(CommonFunctions.RoundWithDirection(Input, CSng(Precision), Dir))
     End Function
     Public Shared Shadows Function Round(ByVal Input As Double, ByVal Precision As Double, ByVal Dir As RoundingDirections) As Double
         Return CommonFunctions.RoundWithDirection(Input, Precision, Dir)
@@ -321,12 +321,12 @@ Partial Public Class SharedLibrary
             Else
                 StatusLogging.WriteSimpleLogMessage("<GetAttrFloatValue> Value returned from attribute lookup was not a numeric value. Using default value " & DefaultValue.ToString & ".",
                                                     StatusReportingHelpers.GenerateAttributeLookupReport(GroupNo, Attr1, Attr2, Attr3),
-                                                    WeltaRia.StatusErrorLevels.Warning)
+                                                    StatusErrorLevels.Warning)
             End If
         Else
             StatusLogging.WriteSimpleLogMessage("<GetAttrFloatValue> Could not get value from attribute lookup. Using default value of " & DefaultValue.ToString & ".",
                                                 StatusReportingHelpers.GenerateAttributeLookupReport(GroupNo, Attr1, Attr2, Attr3),
-                                                WeltaRia.StatusErrorLevels.Warning)
+                                                StatusErrorLevels.Warning)
         End If
         Return DefaultValue
     End Function
@@ -339,7 +339,7 @@ Partial Public Class SharedLibrary
             ' called on it.
             StatusLogging.WriteSimpleLogMessage("<GetAttrStringValue> Could not get value from attribute lookup. Using default value of " & DefaultValue.ToString & ".",
                                 StatusReportingHelpers.GenerateAttributeLookupReport(GroupNo, Attr1, Attr2, Attr3),
-                                WeltaRia.StatusErrorLevels.Warning)
+                                StatusErrorLevels.Warning)
             Return DefaultValue
         End If
     End Function

@@ -273,9 +273,9 @@ Partial Public Class SharedLibrary
         For Each Seg As ISegment In SourceGlass.GlassSegments
             Select Case Seg.SegmentType
                 Case SegmentTypes.Line
-                    Ret.Components.Add(New LineComponent(Seg))
+                    Ret.Components.Add(New LineComponent(DirectCast(Seg, WeltaRia.LineSegment)))
                 Case SegmentTypes.Radius
-                    Ret.Components.Add(New RadiusComponent(Seg, True))
+                    Ret.Components.Add(New RadiusComponent(DirectCast(Seg, RadiusSegment), True))
             End Select
         Next
 

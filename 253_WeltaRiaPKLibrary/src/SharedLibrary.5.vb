@@ -388,7 +388,7 @@ Partial Public Class SharedLibrary
     ''' </summary>
     <Obsolete("CompressString and DecompressString are no longer supported, since they are unused by standard PK and had bugs (added a null character to the string).", True)>
     Public Shared Function CompressString(ByVal SourceString As String) As String
-        Dim byteArray() As Byte = Text.Encoding.UTF8.GetBytes(SourceString)
+        Dim byteArray() As Byte = System.Text.Encoding.UTF8.GetBytes(SourceString)
 
         Dim gzipArchive As New MemoryStream
         ' leaveOpen is True so gzipArchive stays readable after the Using block disposes the
@@ -429,7 +429,7 @@ Partial Public Class SharedLibrary
                 gzipStream.Read(outBuffer, 0, outBuffer.Length)
             End Using
 
-            Return Text.Encoding.UTF8.GetString(outBuffer)
+            Return System.Text.Encoding.UTF8.GetString(outBuffer)
         End Using
     End Function
 

@@ -562,7 +562,7 @@ Partial Public Class SharedLibrary
 
         Dim nvpair As ZALDETIA.CommonLibrary.NameValue.clsNameValue = sourceCommon.ExtraFields.Item(key)
         If nvpair Is Nothing Then
-            sourceCommon.ExtraFields.Add(New NameValue.clsNameValue(key, value))
+            sourceCommon.ExtraFields.Add(New ZALDETIA.CommonLibrary.NameValue.clsNameValue(key, value))
         End If
     End Sub
 
@@ -579,7 +579,7 @@ Partial Public Class SharedLibrary
         If nvpair IsNot Nothing Then
             nvpair.Value = value
         ElseIf createNew Then
-            sourceCollection.Add(New NameValue.clsNameValue(name, value))
+            sourceCollection.Add(New ZALDETIA.CommonLibrary.NameValue.clsNameValue(name, value))
         End If
     End Sub
 

@@ -19,6 +19,12 @@ Public Class SnRConfigurationPanelParametric
     Public Enum SnRConfigurationTypes
         ByRow = 0
         ByColumn = 1
+        ' Members the PK libraries name (appended).
+        HorizontalBays = 9
+        MultiBay = 10
+        SnR_IntermediateRail = 11
+        SnR_IntermediateStile = 12
+        Standard = 13
     End Enum
 
     ''' <summary>
@@ -131,6 +137,12 @@ Public Class SnRConfigurationPanelParametric
         Glass
         Special
         Complex
+        ' Members the PK libraries name (appended).
+        FlatPanel = 10
+        Invalid = 11
+        SpecialPanel = 12
+        Square = 13
+        StockSplitterBar = 14
     End Enum
 
     Public Property AssignedPanelType() As SnRPanelTypes

@@ -128,7 +128,7 @@ Public Class SnRContinuousIntermediateRailParametric
 
         'Make sure we are in a calculation mode where we want to recalculate 
         'our parent and that everything is in place to support this
-        If RecalculationDirection <> PK1.RecalculationDirections.FromParent AndAlso Not IsNothing(Me.ParentDoorSystem) Then
+        If RecalculationDirection <> RecalculationDirections.FromParent AndAlso Not IsNothing(Me.ParentDoorSystem) Then
             'Recalculate our parent, which will then update each subsequent child
             Me.ParentDoorSystem.Recalculate()
         End If

@@ -85,7 +85,7 @@ Public Class SnRGlassPanelParametric
                 ' dictionary enumerates in, e.g. keys 3, 1, 2 apply as 1, 2, 3.
                 If CalculationSpecifications.BeadingDetailOffsets.Count > 0 Then
                     Dim iKeys As New List(Of Integer)
-                    For Each oKVP As KeyValuePair(Of Integer, GeneralFunctions.OffsetSettings) In CalculationSpecifications.BeadingDetailOffsets
+                    For Each oKVP As KeyValuePair(Of Integer, OffsetSettings) In CalculationSpecifications.BeadingDetailOffsets
                         iKeys.Add(oKVP.Key)
                     Next
                     iKeys.Sort()
@@ -148,7 +148,7 @@ Public Class SnRGlassPanelParametric
         End If
 
         Dim iKeys As New List(Of Integer)
-        For Each oKVP As KeyValuePair(Of Integer, GeneralFunctions.OffsetSettings) In CalculationSpecifications.BeadingDetailOffsets
+        For Each oKVP As KeyValuePair(Of Integer, OffsetSettings) In CalculationSpecifications.BeadingDetailOffsets
             iKeys.Add(oKVP.Key)
         Next
         iKeys.Sort()

@@ -27,6 +27,12 @@ Public Class SnRIntermediateRailParametric
     NotSpecified
     Bullet
     DiamondBullet
+      ' Members the PK libraries name (appended).
+      IntermediateRail_Bullet = 9
+      IntermediateRail_DiamondBullet = 10
+      JTask = 11
+      JTaskHorizontal = 12
+      None = 13
   End Enum
 
   ''' <summary>
@@ -175,7 +181,7 @@ Public Class SnRIntermediateRailParametric
     ' unchanged.
     Dim lshape = MyBase.RecalculateShapeFromComponents()
     Select Case lshape
-      Case ExtendedShapes.StandardRect, ExtendedShapes.StandardVerticalRect, AStileAndRailPanelParametric.ExtendedShapes.Rectangle
+      Case ExtendedShapes.StandardRect, ExtendedShapes.StandardVerticalRect, ExtendedShapes.Rectangle
         lshape = ExtendedShapes.StandardHorizontalRect
       Case ExtendedShapes.ExtendedQuarterEyebrow
         lshape = ExtendedShapes.QuarterArchOutRectIn
@@ -649,7 +655,7 @@ Public Class SnRIntermediateRailParametric
   ''' <returns>The string identifier of a recognized node attribute.  If the returned string is empty or nothing,
   ''' the attribute is not recognized.</returns>
   ''' <remarks></remarks>
-  Public Overrides Function LoadCustomSerialization(ByVal SourceNode As System.Xml.XmlNode, ByVal FoundStandardValue As String, Optional ByVal CheckPKUpdate As Boolean = True) As String
+  Public Overrides Function LoadCustomSerialization(ByVal SourceNode As System.Xml.XmlNode, ByVal FoundStandardValue As String, ByVal CheckPKUpdate As Boolean) As String
     Dim LoadResult As String = ""
     Select Case SourceNode.Name
       Case "RailConfigurationType"

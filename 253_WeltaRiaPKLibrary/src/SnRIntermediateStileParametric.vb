@@ -13,7 +13,7 @@ Public Class SnRIntermediateStileParametric
         Me.DrawingSettings.LayerDrawOrder = 110
         Me.DrawingSettings.SelectionOrder = 110
         Me.ShapeLookupList = TwoDimensionalShapeMetadataLists.RailList
-        Me.GeneralOrientation = PK1.GeneralOrientations.Horizontal
+        Me.GeneralOrientation = GeneralOrientations.Horizontal
 
     End Sub
 
@@ -88,7 +88,7 @@ Public Class SnRIntermediateStileParametric
 
         'Make sure we are in a calculation mode where we want to recalculate 
         'our parent and that everything is in place to support this
-        If RecalculationDirection <> PK1.RecalculationDirections.FromParent AndAlso Not IsNothing(Me.ParentConfigurationPanel) Then
+        If RecalculationDirection <> RecalculationDirections.FromParent AndAlso Not IsNothing(Me.ParentConfigurationPanel) Then
             'Recalculate our parent, which will then update each subsequent child
             Me.ParentConfigurationPanel.Recalculate()
         End If
@@ -112,7 +112,7 @@ Public Class SnRIntermediateStileParametric
         oStile.Adorners.Clear()
         ' Moves the copy so that its start point lands on (XLocation, YLocation). XLocation and
         ' YLocation are passed ByRef but are left unchanged here.
-        oStile.Translate(New PK1.PointD(oStile.StartX, oStile.StartY), New PK1.PointD(XLocation, YLocation))
+        oStile.Translate(New PointD(oStile.StartX, oStile.StartY), New PointD(XLocation, YLocation))
         oDrawings.AddRange(oStile.DrawMeLayers())
         'If the DrawReporting flag is true, then draw the reporting dimensions
         If DrawReporting Then

@@ -257,7 +257,7 @@ Public Class SnRSpecialPanelParametric
   ''' <returns>The string identifier of a recognized node attribute.  If the returned string is empty or nothing,
   ''' the attribute is not recognized.</returns>
   ''' <remarks></remarks>
-  Public Overrides Function LoadCustomSerialization(ByVal SourceNode As System.Xml.XmlNode, ByVal FoundStandardValue As String, Optional ByVal CheckPKUpdate As Boolean = True) As String
+  Public Overrides Function LoadCustomSerialization(ByVal SourceNode As System.Xml.XmlNode, ByVal FoundStandardValue As String, ByVal CheckPKUpdate As Boolean) As String
     Dim LoadResult As String = ""
     Select Case SourceNode.Name
       Case "InsideSpecialConfigurationStandardType"

@@ -57,7 +57,7 @@ Public Class SnRWoodPanelParametric
         End If
 
         Dim iKeys As New List(Of Integer)
-        For Each oKVP As KeyValuePair(Of Integer, GeneralFunctions.OffsetSettings) In CalculationSpecifications.BeadingDetailOffsets
+        For Each oKVP As KeyValuePair(Of Integer, OffsetSettings) In CalculationSpecifications.BeadingDetailOffsets
             iKeys.Add(oKVP.Key)
         Next
         iKeys.Sort()
@@ -112,7 +112,7 @@ Public Class SnRWoodPanelParametric
         ' The key list is reused. The raised chain is separate, but oPreviousLayer still holds the
         ' last drawn beading layer for linking.
         iKeys.Clear()
-        For Each oKVP As KeyValuePair(Of Integer, GeneralFunctions.OffsetSettings) In CalculationSpecifications.RaisedPanelOffsets
+        For Each oKVP As KeyValuePair(Of Integer, OffsetSettings) In CalculationSpecifications.RaisedPanelOffsets
             iKeys.Add(oKVP.Key)
         Next
         iKeys.Sort()

@@ -9,4 +9,7 @@ Public Enum StatusErrorLevels
     OK
     HardError
     Warning
+    ' Members the PK libraries name (appended).
+    Alert = 6
+    Information = 7
 End Enum

@@ -2,9 +2,10 @@ Imports WeltaRia
 Imports ZALDETIA.CommonLibrary
 Imports System.Xml
 Imports System.Collections.Generic
-Imports SharedLibrary.MathHelpers
+Imports WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 Imports WeltaRiaAppConfig
-Imports SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary
+Imports WeltaRia.PKLibrary.SharedLibrary.DrawingHelpers
 ''' <summary>
 ''' A slab of a door.
 ''' </summary>
@@ -1677,7 +1678,7 @@ Public Class StileAndRailSlab
 #End Region
 
 #Region " AAdvacnedDrawingParametric Method Overrides "
-    Public Overrides ReadOnly Property Type() As CommonLibrary.AdvancedDrawingParametricTypes
+    Public Overrides ReadOnly Property Type() As AdvancedDrawingParametricTypes
         Get
             Return AdvancedDrawingParametricTypes.SnRSlab
         End Get

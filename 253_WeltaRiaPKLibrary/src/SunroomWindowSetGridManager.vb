@@ -56,7 +56,7 @@ Public Class SunroomWindowSetGridManager : Inherits ASunroomGridManager
         If Me.AreAllRowsFixedHeight Then Me.SetMeasurementSizingMethod(ExtendedMeasurementTypes.Height, MeasurementSizingMethods.Fixed, MeasurementSizingMethodReasons.None)
     End Sub
 
-    Public Overrides ReadOnly Property Type() As ApplicationExtensionFramework.AdvancedDrawingParametricTypes
+    Public Overrides ReadOnly Property Type() As AdvancedDrawingParametricTypes
         Get
             Return AdvancedDrawingParametricTypes.SunroomWindowset
         End Get

@@ -83,7 +83,7 @@ Public Class SunroomPostManager : Inherits ASunroomGridManager
                 Next
             End If
 
-            Dim mullWindowGroup As AMullWindowGroup = windowGroup.mullWindowGroups(eMullTypes.Standard)
+            Dim mullWindowGroup As AMullWindowGroup = windowGroup.mullWindowGroups(0)
 
             If Not mullWindowGroup Is Nothing Then
                 ' Copies every mull in the window group, not only this post's mulls.

@@ -379,7 +379,7 @@ Public Class TextComponent
         Dim oOut As XmlWriter = XmlWriter.Create(oResult, oTargetSettings)
         oOut.WriteStartElement("TextComponent")
         oOut.WriteStartElement("StartPoint")
-        oOut.WriteAttributeString("Value", ZALDETIA.ControlLibrary.SharedLibrary.DrawingHelpers.PointDToString(Me.oStartPoint, System.Globalization.CultureInfo.InvariantCulture))
+        oOut.WriteAttributeString("Value", SharedLibrary.DrawingHelpers.PointDToString(Me.oStartPoint, System.Globalization.CultureInfo.InvariantCulture))
         oOut.WriteEndElement()
         oOut.WriteStartElement("ComponentLocation")
         ' The enum is stored as its number, so renumbering ComponentLocations changes the
@@ -427,7 +427,7 @@ Public Class TextComponent
                 ' keep their current values.
                 Select Case oChildNode.Name
                     Case "StartPoint"
-                        Me.oStartPoint = ZALDETIA.ControlLibrary.SharedLibrary.DrawingHelpers.ParsePointD(sBuffer, System.Globalization.CultureInfo.InvariantCulture)
+                        Me.oStartPoint = SharedLibrary.DrawingHelpers.ParsePointD(sBuffer, System.Globalization.CultureInfo.InvariantCulture)
                     Case "ComponentLocation"
                         Me.oComponentLocation = CType(sBuffer, Int32)
                     Case "Text"

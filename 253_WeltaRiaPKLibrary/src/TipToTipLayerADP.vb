@@ -78,7 +78,7 @@ Public MustInherit Class ATipToTipLayerADP
         End Set
     End Property
 
-    Public Property DetailedADP() As AAdvacnedDrawingParametric
+    Public Property DetailedADP() As AAdvacnedDrawingParametric Implements ITipToTipLayerADP.DetailedADP
         Get
             Return Me.oDetailedADP
         End Get
@@ -294,7 +294,7 @@ Public MustInherit Class ATipToTipLayerADPList(Of T As ATipToTipLayerADP)
     ''' <summary>
     ''' Matches by reference identity only, so an equal but separate instance is not found.
     ''' </summary>
-    Public Function ContainsADP(ByVal SourceADP As AAdvacnedDrawingParametric) As Boolean
+    Public Function ContainsADP(ByVal SourceADP As AAdvacnedDrawingParametric) As Boolean Implements ITipToTipLayerADPList(Of T).ContainsADP
         For Each ttt As ATipToTipLayerADP In Me
             If ttt Is SourceADP Then Return True
         Next

@@ -1,11 +1,6 @@
 using System;
 using System.Drawing;
 using System.Collections;
-using ZALDETIA.Data.ParadigmPlus;
-using ZALDETIA.Language;
-using WeltaRia.WindowClassLibrary;
-using WeltaRia.Interface.QAD;
-using ZALDETIA.Widgets;
 using Microsoft.VisualBasic;
 namespace WeltaRia.GrillePattern
 {

@@ -14,7 +14,7 @@ Imports RC.PART1.PK1
 Imports WeltaRia.CADConstants
 
 Partial Public Class WindowDrawing
-    Inherits WeltaRia.GeneratedScript_Drawing
+    Inherits GeneratedScript_Drawing
 
     ''' <summary>
     ''' Labels each segment by its position in the list only, so the list must run left side,

@@ -702,7 +702,7 @@ Partial Public Class WindowDrawing : Inherits GeneratedScript_Drawing
         'make sure frame sizes are set
         For Each oDim As Dimension In window.Dimensions
             ' A hidden dimension is still checked when its CommonLogicValue is Require.
-            If oDim.Visible Or oDim.CommonLogicValue = Require Then
+            If oDim.Visible Or oDim.CommonLogicValue = CommonLogicValues.Require Then
 
                 Select Case oDim.BackendName
                     ' NaN fails every comparison, so the check also tests for it separately;

@@ -1,7 +1,7 @@
 Imports DorroTo.RenderControl.Primes
 
 Public Class FullOval
-    Inherits WeltaRia.Parametrics.Parametric
+    Inherits WeltaRia.Parametric
 
     ''' <summary>
     ''' DrawMeLayers this is it. It uses the m_AL parametric list to figure out what to draw.

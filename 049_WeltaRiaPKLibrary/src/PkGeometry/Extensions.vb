@@ -379,6 +379,18 @@ Namespace PkGeometry
 
         End Function
 
+        ''' <summary>this is less than value, or within tolerance of it (the parametric shapes' comparisons).</summary>
+        <Extension()> _
+        Public Function LessThanOrEqualWithinTolerance(ByVal this As Double, ByVal value As Double, ByVal tolerance As Double) As Boolean
+            Return this <= value + tolerance
+        End Function
+
+        ''' <summary>this is greater than value, or within tolerance of it.</summary>
+        <Extension()> _
+        Public Function GreaterThanOrEqualWithinTolerance(ByVal this As Double, ByVal value As Double, ByVal tolerance As Double) As Boolean
+            Return this >= value - tolerance
+        End Function
+
 #End Region
 
 #Region " Object "

@@ -1,6 +1,9 @@
 Namespace PkGeometry
     Public Interface IToIntPoints
         Function PolyPath() As IEnumerable(Of ClipperLib.IntPoint)
+        ' Members its implementers implement (missing from the first commit's declaration).
+        ReadOnly Property StartPoint() As ClipperLib.IntPoint
+        ReadOnly Property EndPoint() As ClipperLib.IntPoint
     End Interface
 
     Public Interface IClipperScale
@@ -42,6 +45,21 @@ Namespace PkGeometry
         ''' (256).
         ''' </summary>
         FullCircle = 255
+        ' Members the PK libraries name (appended).
+        None = 257
+        AllQudrants = 258
+        North = 259
+        West = 260
+        South = 261
+        East = 262
+        First = 263
+        Fifth = 264
+        Third = 265
+        Seventh = 266
+        Second = 267
+        Fourth = 268
+        Sixth = 269
+        Eighth = 270
     End Enum
 
 End Namespace

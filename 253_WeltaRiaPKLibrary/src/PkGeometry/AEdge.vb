@@ -18,7 +18,7 @@ Public MustInherit Class AEdge
     Private _toleranceEquality As IntPointEqualityComparer = Nothing
     Public MustOverride Function ToPrime() As primes.ADrawItems
     Public MustOverride Function ToAdpComponent() As IComponent
-    Public MustOverride Function PolyPath() As System.Collections.Generic.IEnumerable(Of IntPoint)
+    Public MustOverride Function PolyPath() As System.Collections.Generic.IEnumerable(Of IntPoint) Implements IToIntPoints.PolyPath
 
     ''' <summary>
     ''' Tests if a point lies on the edge within the tolerance.
@@ -26,12 +26,16 @@ Public MustInherit Class AEdge
     Public MustOverride Function PointOnEdge(ByVal testPoint As IntPoint) As Boolean
 
     Protected MustOverride Overloads Function [GetIntersections](ByVal line As LineEdge) _
-        As system.Collections.Generic.IEnumerable(Of IntPoint) _
-        Implements IToIntPoints.GetIntersections
+        As system.Collections.Generic.IEnumerable(Of IntPoint)
 
     Protected MustOverride Overloads Function [GetIntersections](ByVal arc As ArcEdge) _
-        As System.Collections.Generic.IEnumerable(Of IntPoint) _
-        Implements IToIntPoints.GetIntersections
+        As System.Collections.Generic.IEnumerable(Of IntPoint)
+
+    ''' <summary>An edge and the scale its points are in (the edges' own constructors pass it). Missing from the first commit.</summary>
+    Protected Sub New(ByVal startPoint As IntPoint, ByVal endPoint As IntPoint, ByVal scaleData As IClipperScale)
+        Me.New(startPoint, endPoint)
+        _scaleData = New ClipperScaleData(scaleData.ScaleFactor, scaleData.PointTolerance)
+    End Sub
 
     Private Sub New(ByVal startPoint As IntPoint, ByVal endPoint As IntPoint)
         _startPoint = startPoint

@@ -139,6 +139,11 @@ Namespace PkGeometry
     ''' <param name="startPoint">The Arc's Start Point.</param>
     ''' <param name="endPoint">The Arc's end point.</param>
     ''' <param name="clockwise">Indicates whether the Arc moves in a Clockwise direction from <see cref="StartPoint"/> to <see cref="EndPoint"/>.</param>
+    ''' <summary>A copy of an arc for a clipping run (ParadigmClipper keeps the copies of its input arcs). Missing from the first commit.</summary>
+    Protected Friend Sub New(source As ArcEdge, surroundingEdges As IEnumerable(Of AEdge))
+      Me.New(source.CenterPoint, source.StartPoint, source.EndPoint, source.IsClockwise, source)
+    End Sub
+
     Protected Friend Sub New(centerPoint As IntPoint, startPoint As IntPoint, endPoint As IntPoint, clockwise As Boolean, scaleData As IClipperScale)
       MyBase.New(startPoint, endPoint, scaleData)
       _centerPoint = centerPoint
@@ -163,7 +168,7 @@ Namespace PkGeometry
       Dim _negDiff As Boolean = _diff.Radians < 0
       'Determine "good" endAngle
       If IsFullCircle Then
-        If EqualWithinTolerance(_diff.Radians, 0, _tol) Then
+        If Extensions.EqualWithinTolerance(_diff.Radians, 0, _tol) Then
           If IsClockwise Then
             _endAngle = _startAngle - 2 * PI
           Else
@@ -269,8 +274,8 @@ Namespace PkGeometry
       Dim _sa As Angle = StartAngle
       Dim _ea As Angle = EndAngle
       GetPrimeAngles(_sa, _ea)
-      Return New DorroTo.RenderControl.Primes.DrawArc(_c.X, _c.Y, _r,
-                                                          _sa.DegreesF, _ea.DegreesF, 0, Constants.DefaultLineColor, 0)
+      Return New DorroTo.RenderControl.Primes.DrawArc(CSng(_c.X), CSng(_c.Y), CSng(_r),
+                                                          _sa.DegreesF, _ea.DegreesF, 0, Constants.DefaultLineColor, CShort(0))
     End Function
 
     Public Overrides Function ToAdpComponent() As IComponent

@@ -156,7 +156,7 @@ Public Class LineEdge
                 If Me.Dx = 0 AndAlso Me.Dy = 0 Then
                     _unitNorm = New PointD()
                 Else
-                    Dim invLength As Double = (1 / Math.Sqrt(CDouble(Me.Dx * Me.Dx + Me.Dy * Me.Dy)))
+                    Dim invLength As Double = (1 / Math.Sqrt(CDbl(Me.Dx * Me.Dx + Me.Dy * Me.Dy)))
                     ' For example, Dx = 3 and Dy = 4 give length 5 and normal (0.8, -0.6).
                     _unitNorm = New PointD(Me.Dy * invLength, -Me.Dx * invLength)
                 End If
@@ -175,7 +175,7 @@ Public Class LineEdge
                 If Me.Dx = 0 AndAlso Me.Dy = 0 Then
                     _unitVector = New PointD()
                 Else
-                    Dim invLength As Double = (1 / Math.Sqrt(CDouble(Me.Dx * Me.Dx + Me.Dy * Me.Dy)))
+                    Dim invLength As Double = (1 / Math.Sqrt(CDbl(Me.Dx * Me.Dx + Me.Dy * Me.Dy)))
                     ' For example, Dx = 3 and Dy = 4 give (0.6, 0.8).
                     _unitVector = New PointD(Me.Dx * invLength, Me.Dy * invLength)
                 End If

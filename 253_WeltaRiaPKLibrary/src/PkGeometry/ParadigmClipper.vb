@@ -12,7 +12,7 @@ Namespace PkGeometry
 #Region " IClipperScale implementation "
 
         <Obsolete("Replaced by PointTolerance.", True)>
-        Public ReadOnly Property ToleranceDistance As Double Implements IClipperScale.ToleranceDistance
+        Public ReadOnly Property ToleranceDistance As Double
             Get
                 Return PointTolerance
             End Get
@@ -74,6 +74,17 @@ Namespace PkGeometry
 
         Private Sub New()
             MyBase.New(0)
+        End Sub
+
+        ''' <summary>A clipper in the scale of that measurement system (GetScaleFactor) and the default tolerance. Missing from the first commit.</summary>
+        Public Sub New(measurementType As ManufacturerMeasurementTypes)
+            Me.New(New ClipperScaleData(GetScaleFactor(measurementType)))
+        End Sub
+
+        ''' <summary>A clipper working in the scale and tolerance of clipperInfo (the offsetter and the shape builders make theirs so). Missing from the first commit.</summary>
+        Public Sub New(clipperInfo As IClipperScale)
+            Me.New()
+            _scaleData = New ClipperScaleData(clipperInfo.ScaleFactor, clipperInfo.PointTolerance)
         End Sub
 
         ''' <summary>Accepts raw shapes and performs a union operation</summary>

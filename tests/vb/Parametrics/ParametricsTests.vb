@@ -1,0 +1,85 @@
+Imports System.IO
+Imports WeltaRia
+Imports DorroTo.RenderControl.Primes
+Imports Xunit
+
+' The VB parametric shapes (P<moniker>.dll), loaded as the configurator loads them: TelvoTia, set up with the
+' configurator's PK folder, opens P + the moniker's last part + .dll from its \p\ folder and creates the class.
+Public Class ParametricsTests
+    Private Const Moniker As String = "com.asicode://paradigmplus//Parametric//"
+
+    ' <checkout>\bin\Configurators\PP\PP1, found from the test assembly's folder upwards
+    Private Shared Function ConfiguratorPath() As String
+        Dim dir = New DirectoryInfo(AppDomain.CurrentDomain.BaseDirectory)
+        While Not Directory.Exists(Path.Combine(dir.FullName, "bin", "Configurators", "PP", "PP1"))
+            dir = dir.Parent
+        End While
+        Return Path.Combine(dir.FullName, "bin", "Configurators", "PP", "PP1")
+    End Function
+
+    ' As the configurator's InitializeClassFactory: the PK location is the configurator path plus PK and the version.
+    Private Shared Function NewClassFactory() As TelvoTia
+        Dim factory As New TelvoTia()
+        factory.Initialize(False, Nothing, ConfiguratorPath() & "\PK1", Nothing, ConfiguratorPath(), Nothing,
+                           CInt(CompiledPKDLLTypes.VBNET), Nothing, Nothing, 1, False, False, Nothing, False, False,
+                           ZALDETIA.CommonLibrary.PKCacheLogLevels.None, False)
+        Return factory
+    End Function
+
+    Private Shared Function Load(className As String) As Parametric
+        Return DirectCast(NewClassFactory().GetObject("parametric", className, Moniker & className, 0), Parametric)
+    End Function
+
+    Private Shared Function Draw(p As Parametric, ParamArray sizes() As Object) As List(Of String)
+        For i = 0 To sizes.Length - 1 Step 2
+            p.AddParameter(CStr(sizes(i)), CSng(sizes(i + 1)))
+        Next
+        Dim layers As New ArrayList
+        p.DrawMeLayers(layers)
+        Return layers.Cast(Of LayerContainer)().Select(Function(l) l.sLayerName).ToList()
+    End Function
+
+    <Fact>
+    Public Sub EveryParametricDll_LoadsByItsMoniker_AsItsClass()
+        Dim dlls = Directory.GetFiles(Path.Combine(ConfiguratorPath(), "PK1", "p"), "P*.dll")
+        Assert.True(dlls.Length >= 42)
+        For Each dll In dlls
+            Dim className = Path.GetFileNameWithoutExtension(dll).Substring(1)
+            Dim p = Load(className)
+            Assert.Equal("WeltaRia.Parametrics." & className, p.GetType().FullName)
+        Next
+        Assert.ThrowsAny(Of Exception)(Function() Load("NoSuchShape"))
+    End Sub
+
+    <Fact>
+    Public Sub ElongatedCircle_DrawsItsFrameGlassAndOpening_ForTheSizeGiven()
+        Dim p = Load("ElongatedCircle")
+        Dim layers = Draw(p, "StartX", 0, "StartY", 0, "Frame Width", 60, "Frame Height", 20,
+                          "Glass Head Offset", 1.5, "Daylight Opening Head Offset from Glass", 0.5)
+        Assert.Equal(New String() {"Outside Frame", "Glass", "Daylight Opening"}, layers.ToArray())
+        Dim g = p.glass(0)
+        Assert.Equal(New Single() {1.5F, 1.5F, 57, 17}, New Single() {g.StartX, g.StartY, g.Width, g.Height})
+        Assert.Equal(New Single() {2, 2, 56, 16}, New Single() {g.DOStartX, g.DOStartY, g.DOWidth, g.DOHeight})
+        ' the glass outline: end arcs of radius 10 - 1.5 about (10, 10) and (50, 10), joined by its long sides
+        Dim arcs = g.GlassSegments.Cast(Of ISegment)().OfType(Of RadiusSegment)().ToList()
+        Assert.Equal(New Single() {8.5F, 8.5F}, arcs.Select(Function(a) a.Radius).ToArray())
+        Assert.Equal(New Single() {10, 50}, arcs.Select(Function(a) a.CenterX).ToArray())
+        Dim sides = g.GlassSegments.Cast(Of ISegment)().OfType(Of LineSegment)().ToList()
+        Assert.Equal(New Single() {18.5F, 1.5F}, sides.Select(Function(s) s.StartY).ToArray())
+        Assert.Equal(New Single() {40, 40}, sides.Select(Function(s) s.Length).ToArray())
+    End Sub
+
+    ' The shapes draw any size they are given; the one they refuse is a glass corner below its minimum radius.
+    <Fact>
+    Public Sub Quattrefoil_RefusesAGlassCornerBelowItsMinimum_ButNotTheOpenings()
+        Dim p = Load("Quattrefoil")
+        Draw(p, "StartX", 0, "StartY", 0, "Frame Width", 48, "Rectangle Width", 20, "Frame Radius", 10,
+             "Frame Inside Radius", 1, "Minimum Glass Radius", 3, "Glass Head Offset", 1,
+             "Daylight Opening Head Offset from Glass", 0.5)
+        Dim radii = Function(segments As SegmentList) segments.Cast(Of ISegment)().OfType(Of RadiusSegment)().
+            Select(Function(a) a.Radius).Distinct().OrderBy(Function(r) r).ToArray()
+        ' the glass's corners: 1 + 1 is below 3, so 3; its head arcs 10 - 1. The opening's keep 1 + 1.5 and 10 - 1.5.
+        Assert.Equal(New Single() {3, 9}, radii(p.glass(0).GlassSegments))
+        Assert.Equal(New Single() {2.5F, 8.5F}, radii(p.glass(0).DOSegments))
+    End Sub
+End Class
