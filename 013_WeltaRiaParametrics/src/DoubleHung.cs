@@ -70,7 +70,7 @@ namespace WeltaRia.Parametrics
 			bool bIsNewGlassObject;
 
 			DorroTo.RenderControl.Primes.LayerContainer oLC;
-			WeltaRia.Parametrics.Glass oGlass;
+			WeltaRia.Glass oGlass;
 
 			alInternalLayers = new System.Collections.ArrayList();
 
@@ -78,7 +78,7 @@ namespace WeltaRia.Parametrics
 			// is null or empty, new Glass objects are built and appended at the end.
 			if (glass == null)
 			{
-				glass = new WeltaRia.Parametrics.GlassList();
+				glass = new WeltaRia.GlassList();
 				bIsNewGlassObject = true;
 			}
 			else if (glass.Count > 0)
@@ -466,7 +466,7 @@ namespace WeltaRia.Parametrics
 
 					if (bIsNewGlassObject)
 					{
-						oGlass = new WeltaRia.Parametrics.Glass();
+						oGlass = new WeltaRia.Glass();
 					}
 					else
 					{

@@ -12,10 +12,7 @@ using System.Xml;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.User;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.XmlSecurity;
-using ZALDETIA.CommonLibrary.Translation;
 using WeltaRia.WebCommon.Encryption;
-using ZALDETIA.CommonLibrary.SecurityLicensing;
 using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.CommonLibrary.ConfiguratorAndEditor;
 using ZALDETIA.CommonLibrary.PerformanceData;
@@ -926,7 +923,7 @@ namespace ZALDETIA.LineItemConfigurator {
         // Defaults to the folder holding this assembly, found by cutting the path at its last
         // backslash.
         configDir = typeof(LineItemConfigurator).Assembly.Location;
-        configDir = configDir.Substring(0, configDir.LastIndexOf("\\"));
+        configDir = Path.GetDirectoryName(configDir);
       }
 
       config = new DirectoryInfo(configDir);
@@ -935,7 +932,7 @@ namespace ZALDETIA.LineItemConfigurator {
 
       // All encrypted config files in the folder are ordered and then decrypted together into one
       // XML text. A folder with none, or text that is not XML, makes LoadXml throw.
-      FileInfo[] orderedFiles = Encryption.GetOrderedConfigFiles(files, "configurator", ".config.enc");
+      List<FileInfo> orderedFiles = Encryption.GetOrderedConfigFiles(files, "configurator", ".config.enc");
 
       encryptionText = encryptionObject.DecryptAndUpdateIP(orderedFiles, new List<FileInfo>());
 
@@ -1224,7 +1221,14 @@ namespace ZALDETIA.LineItemConfigurator {
         // Enumerates every top-level window on the calling thread, so it must run on the thread
         // that created the dialog. It also disposes windows belonging to other code on that
         // thread.
-        LineItemConfigurator.UnsafeNativeMethods.EnumThreadWindows(LineItemConfigurator.SafeNativeMethods.GetCurrentThreadId(), new NativeMethods.EnumThreadWindowsCallback(Callback), LineItemConfigurator.NativeMethods.NullHandleRef);
+        try
+        {
+            LineItemConfigurator.UnsafeNativeMethods.EnumThreadWindows(LineItemConfigurator.SafeNativeMethods.GetCurrentThreadId(), new NativeMethods.EnumThreadWindowsCallback(Callback), LineItemConfigurator.NativeMethods.NullHandleRef);
+        }
+        // Windows' calls are missing under Mono: there are no native windows of the thread to go through.
+        catch (Exception ex) when (ex is DllNotFoundException || ex is EntryPointNotFoundException)
+        {
+        }
       }
       static bool Callback(IntPtr hWnd, IntPtr lparam) {
         Control c = Control.FromHandle(hWnd);

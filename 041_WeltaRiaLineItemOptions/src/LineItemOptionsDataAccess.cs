@@ -391,7 +391,7 @@ public LineItemOptionsDataAccess(string centerpointOrFENMEROConnectionString, st
         /// produced it. Callers fill the table, and UpdateLineItemOptions writes it back using the
         /// same column order.
         /// </summary>
-        public static void GetLIOptionsSchemaInformation(SqlConnection connection, int commandTimeout, out DataTable lineItemOptionsSchema, out SqlDataAdapter lineItemOptionsDataAdapter)
+        public static void GetLIOptionsSchemaInformation(SqlConnection connection, int commandTimeout, ref DataTable lineItemOptionsSchema, ref SqlDataAdapter lineItemOptionsDataAdapter)
         {
             const string query = "SELECT * FROM LineItemOptions WHERE 1=0";
 

@@ -6,6 +6,7 @@ using System.Collections.Generic;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.CommonLibrary.TerminalServer;
+using ApplicationConfiguration = ZALDETIA.ApplicationConfiguration;
 
 namespace WeltaRia
 {
@@ -423,6 +424,9 @@ namespace WeltaRia
         public bool AllowMultipleSessions { get { return true; } }
         public bool DisconnectedApplication { get { return false; } }
         public int LastLoginDayLimit { get { return 1000; } }
+        public bool RunInRetailMode { get { return false; } }
+        public string DebugAppPath { get { return ""; } }
+        public string ForgotPasswordURL { get { return ""; } }
 
         public bool UseSharedAppFolderForTerminalServices { get { return m_UseSharedAppFolderForTerminalServices; } }
         public bool IsTerminalSession { get { return m_IsTerminalSession; } }

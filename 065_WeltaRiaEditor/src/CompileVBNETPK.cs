@@ -8,7 +8,6 @@ using System.Linq;
 using System.Data;
 using System.Data.SqlClient;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Brands.DataAccess;
 using ZALDETIA.CommonLibrary.Brands;
 using System.IO;
 

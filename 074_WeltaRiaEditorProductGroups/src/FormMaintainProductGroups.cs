@@ -180,10 +180,10 @@ namespace WeltaRiaEditor.ProductGroups
                         catch
                         { }
 
-                        ProductGroupTypes eType = ProductGroupTypes.Standard;
+                        ProductGroupTypes eType = ProductGroupTypes.Normal;
                         try
                         {
-                            // NULL makes the conversion throw, which leaves Standard. An integer
+                            // NULL makes the conversion throw, which leaves Normal. An integer
                             // that matches no enum member is kept as is, and its ToString shows
                             // the number.
                             eType = (ProductGroupTypes)(Convert.ToInt32(oDR["Type"]));

@@ -198,7 +198,7 @@ namespace WeltaRiaEditor.ProductGroups
             string oQuery;
             switch (m_eProductGroupType)
             {
-                case ProductGroupTypes.PestProductGroups:
+                case ProductGroupTypes.Normal:
                     //Pesticide Only Query
                     oQuery = "select ID, Name from ProductGroups where (type = 0 or type is null) and (Deleted is null or deleted = 0)"; break;
                 default:

@@ -559,7 +559,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 // The lookup type is appended from an enum cast to int; only the price book is
                 // parameterised.
                 strSQL = "SELECT * FROM PricingLookups WHERE PriceBookID = @PriceBookID" +
-                     " AND LookupType = " + System.Convert.ToString((int)PricingLookupTypes.AttributePricing);
+                     " AND LookupType = " + System.Convert.ToString((int)PricingLookupTypes.Attribute);
 
                 SqlCommand PPlusCmd = new SqlCommand(strSQL, PPlusSQL);
                 PPlusCmd.Parameters.AddWithValue("@PriceBookID", PriceBookID);

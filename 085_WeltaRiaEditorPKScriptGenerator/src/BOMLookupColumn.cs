@@ -20,7 +20,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
         {
             this.ID = ID;
             this.ColumnType = ColumnType;
-            this.TemplateType = WeltaRia.TemplateTypes.NotSet;
+            this.TemplateType = WeltaRia.TemplateTypes.NotSpecified;
             this.SimpleRuleQuestionID = 0;
             this.SRQ = null;
             this.LookupID = 0;

@@ -65,7 +65,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     if (oValue != DBNull.Value)
                     {
                         // A NULL template type leaves TemplateType.NotSet.
-                        y_newrow.TemplateType = (ParadigmPlus.TemplateTypes)Convert.ToInt32(oValue);
+                        y_newrow.TemplateType = (WeltaRia.TemplateTypes)Convert.ToInt32(oValue);
                     }
                     oValue = dr["blc_LookupID"];
                     if (oValue != DBNull.Value)

@@ -870,7 +870,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
 			// Rounding is applied only when a direction is given and the precision is nonzero; a
 			// zero precision turns rounding off.
-			bool bRoundingRules = (rule.RoundingDirection != RoundingDirections.NoRounding) &&
+			bool bRoundingRules = (rule.RoundingDirection != RoundingDirections.None) &&
 				(rule.RoundingPrecision != 0);
 			bool bTagAlreadyDone = false;
 
@@ -1027,17 +1027,17 @@ namespace WeltaRiaEditor.PKScriptGenerator
 					case BOMLookupColumnTypes.Template:
 						switch (oCol.TemplateType)
 						{
-							case TemplateTypes.UnitOrSub:
+							case WeltaRia.TemplateTypes.BaseProductType:
 								v = VAR_BASEPTYPE; break;
-							case TemplateTypes.UnitOrSubConfiguration:
+							case WeltaRia.TemplateTypes.ProductConfiguration:
 								v = VAR_PCONF; break;
-							case TemplateTypes.UnitOrSubType:
+							case WeltaRia.TemplateTypes.ProductType:
 								v = VAR_PTYPE; break;
-							case TemplateTypes.Series:
+							case WeltaRia.TemplateTypes.Series:
 								v = VAR_SERIES; break;
-							case TemplateTypes.UnitOrSubShape:
+							case WeltaRia.TemplateTypes.Shape:
 								v = VAR_SHAPE; break;
-							case TemplateTypes.UnitOrSubSuffixType:
+							case WeltaRia.TemplateTypes.SubUnitType:
 								v = VAR_SUTYPE; break;
 						}
 						oVar = m_UnitOrSubunitVariables.FindVariable(v);

@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;
-using WeltaRiaEditor.ClassLibrary;
 
 namespace WeltaRiaEditor.PKScriptGenerator
 {

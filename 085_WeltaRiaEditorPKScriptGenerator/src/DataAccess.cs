@@ -6,17 +6,17 @@ namespace WeltaRiaEditor.PKScriptGenerator
     public static class DataAccess
     {
         /// <summary>
-        /// The schema is cached for the whole process and keyed by one connection string; DB_ERROR
+        /// The schema is cached for the whole process and keyed by one connection string; NotSet
         /// means nothing has been read yet.
         /// </summary>
-        private static WeltaRia.DBSchemaVersions m_DBSchema = WeltaRia.DBSchemaVersions.DB_ERROR;
+        private static WeltaRia.DBSchemaVersions m_DBSchema = WeltaRia.DBSchemaVersions.NotSet;
         private static string m_sConnectionString = String.Empty;
 
         /// <summary>
         /// Gets the current DB version using this dataconnection object
         /// </summary>
         /// <param name="oConn">the handle to the DB</param>
-        /// <returns>returns the DBVersion of hte associated DB or 1(DBSchemaVersions._1_0_1_4)</returns>
+        /// <returns>returns the DBVersion of hte associated DB or 1(DBSchemaVersions.Initial)</returns>
         public static WeltaRia.DBSchemaVersions DBSchema(String ConnectionString)
         {
             // This builds a new connection that nothing here disposes; if it is opened, it is left
@@ -28,14 +28,14 @@ namespace WeltaRiaEditor.PKScriptGenerator
         {
             // A new lookup happens only before the first read or when the connection string
             // differs from the cached one.
-            if (m_DBSchema == WeltaRia.DBSchemaVersions.DB_ERROR || !m_sConnectionString.Equals(oConn.ConnectionString))
+            if (m_DBSchema == WeltaRia.DBSchemaVersions.NotSet || !m_sConnectionString.Equals(oConn.ConnectionString))
             {
                 SqlCommand oSchemaCommand = null;
                 object oSchemaValue;
 
                 // The fallback and the cache key are set before the query, so a missing or NULL
-                // SchemaVersion leaves _1_0_1_4 cached.
-                m_DBSchema = WeltaRia.DBSchemaVersions._1_0_1_4;
+                // SchemaVersion leaves Initial cached.
+                m_DBSchema = WeltaRia.DBSchemaVersions.Initial;
                 m_sConnectionString = oConn.ConnectionString;
 
                 try

@@ -246,7 +246,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
     {
       // Schema 41 is the first version with the TargetPriceModProperty and ValuePriceModProperty
       // columns. On older schemas these fields stay at their enum default.
-      bool isSchemaAtLeast41 = (DataAccess.DBSchema(ConnectionString) >= 41);
+      bool isSchemaAtLeast41 = ((int)DataAccess.DBSchema(ConnectionString) >= 41);
 
 
       object o; // Stores the value from the DB.
@@ -993,7 +993,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
       {
         // Only lookups of the DimensionalTable type are loaded. Their records are then fetched by
         // using the lookup's Name as the price code.
-        string sSQL = "SELECT * FROM PricingLookups WHERE PriceBookID = " + PriceBookID + " AND LookupType = " + ((int)PricingLookupTypes.DimensionalTable).ToString() ;
+        string sSQL = "SELECT * FROM PricingLookups WHERE PriceBookID = " + PriceBookID + " AND LookupType = " + ((int)PricingLookupTypes.Dimension).ToString() ;
         SqlCommand com = new SqlCommand(sSQL, conn);
         r = com.ExecuteReader();
 

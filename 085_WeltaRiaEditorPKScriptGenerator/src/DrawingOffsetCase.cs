@@ -2,7 +2,6 @@ using System;
 using System.Data.SqlClient;
 
 using WeltaRiaEditor;
-using WeltaRiaEditor.DL;
 using WeltaRia;
 
 namespace WeltaRiaEditor.PKScriptGenerator

@@ -7,9 +7,7 @@ using System.CodeDom;
 using System.CodeDom.Compiler;
 
 using WeltaRiaEditor;
-using WeltaRiaEditor.DL;
 using WeltaRia;
-using WeltaRia.PKLibrary.CommonConstants;
 
 namespace WeltaRiaEditor.PKScriptGenerator
 {

@@ -26,7 +26,16 @@ namespace WeltaRiaEditor.PKScriptGenerator
         WindowDimension,
         TargetAssembly,
         TargetPart,
-        TargetBaseUnit
+        TargetBaseUnit,
+
+        // Named by 034's templates logic (appended).
+        Grille,
+        Grille_InputValue,
+        List,
+        Text,
+        // Named by 147's BOM generator logic (appended).
+        GrilleApplicationQuestionType, GrilleApplicationType, GrillePatternType, ParameterQuestionType, Question,
+        WrappingParameterQuestionType, grille_layout, grille_length, grille_question, window_question, wrap_question
     }
 
     /// <summary>
@@ -68,6 +77,101 @@ namespace WeltaRiaEditor.PKScriptGenerator
         GrillePatternDefault,
         SwitchDrawingParametric,
         SetDrawingParameterValue,
+
+        // Named by 034's templates logic (appended).
+        ActionRule,
+        AddAssemblyRule,
+        AddHardwareRule,
+        AddPartRule,
+        AlternateHardwareRule,
+        AlternatePartRule,
+        AssemblyMUOMQuantityCalculationRule,
+        AssemblyParameterQuantityCalculationRule,
+        AssemblySubstitutionRule,
+        ChangeDefaultListSelectionRule,
+        ChangeDefaultNoteRule,
+        ChangeDefaultSelectionRule,
+        ChangeDefaultTextSelectionRule,
+        DrawingRule,
+        FuzzyComputeALGORule,
+        GrilleClearCell,
+        GrillePatternAppend,
+        GrilleSetCell,
+        GroupRule,
+        HSActivationRule,
+        HSDeactivationRule,
+        HardwareSubstitutionRule,
+        ItemQuantityCalculationRule,
+        MDataPricingRule,
+        NoteRule,
+        PartMUOMQuantityCalculationRule,
+        PartParameterQuantityCalculationRule,
+        PartSubstitutionRule,
+        ProductTypeDrawingRule,
+        ResetQANote,
+        SelectionRule,
+        SetQANote,
+        SetSubfolder,
+        SubfolderApply,
+        SubfolderMerge,
+        SubfolderOrMerge,
+        SubstituteAssemblyRule,
+        SubstitutePartRule,
+        UniformAnswerChangeDefaultSelectionRule,
+        UnsetSubfolder,
+
+        // Named by 188's rule view (appended).
+        BOMAssemblyDown,
+        BOMAssemblyOver,
+        BOMAssmInstrAdd,
+        BOMAssmInstrRemove,
+        BOMPartInstrAdd,
+        BOMPartInstrRemove,
+        BOMPartAdd,
+        BOMPartErase,
+        BOMPartOffsetUp,
+        BOMPartOffsetDown,
+        BOMPartOversize,
+        BOMPartUndersize,
+        BOMPartAssmInstrAdd,
+        BOMPartAssmInstrRemove,
+        BOMPartPartInstrAdd,
+        BOMPartPartInstrRemove,
+        BOMOpGenAdd,
+        BOMOpGenRemove,
+        RuleTypeBOMAssembly,
+        RuleTypeBOMAssemblyPredicate,
+        RuleTypeBOMInstructionAlert,
+        RuleTypeBOMInstructionAlertPieceCount,
+        RuleTypeBOMInstructionHasAssembly,
+        RuleTypeBOMInstructionHasAssemblyPredicate,
+        RuleTypeBOMPartAssemblyControl,
+        RuleTypeBOMPartAssemblyControlPredicate,
+        RuleTypeBOMPartInstructionHasPart,
+        RuleTypeBOMPartInstructionHasPartPredicate,
+        RuleTypeBOMPartInstructionQuantity,
+        RuleTypeBOMPartInstructionQuantityPredicate,
+        RuleTypeBOMPartIsStructure,
+        RuleTypeBOMPartIsStructurePredicate,
+        RuleTypeBOMPartQuantity,
+        RuleTypeBOMPartQuantityPredicate,
+        RuleTypeBOMRoutingCodeIsOption,
+        RuleTypeBOMRoutingCodeIsOptionPredicate,
+
+        // Named by 147's BOM rule comments (appended).
+        WindowAssemblyUnitExclusion, DepartmentAssemblyUnitExclusion, DepartmentAssmInstrExclusion,
+        WindowUnitAssemblyInstrValueAssignment, DepartmentUnitAssemblyInstrValueAssignment,
+        WindowAssmRoutingExclusion, DepartmentAssmRoutingExclusion, WindowAssmPartExclusion, DepartmentAssmPartExclusion,
+        WindowAssmPartIDValueAssignment, DepartmentAssmPartIDValueAssignment, WindowAssmPartValueAssignment,
+        DepartmentAssmPartValueAssignment, DepartmentPartInstrExclusion, WindowPartInstrValueAssignment,
+        DepartmentPartInstrValueAssignment,
+        // Named by 147's BOM generator logic (appended).
+        AddAssembly, AddAssmInstr, AddBOMAssembly, AddPartInstr, AssemblyAdvancedFunction, AssemblyEqual,
+        AssemblyInstructionEqual, AssemblyInstructionLike, AssemblyInstructionNoPrice, AssemblyInstructionPriced, AssemblyLike,
+        BaseUnitAdvancedFunction, CopyFrame, CustomPart, ExcludeCODERule, PartEqual, PartInstructionEqual, PartInstructionLike,
+        PartInstructionNoPrice, PartInstructionPriced, PartLike, PartPrefixEqual, PartPrefixLike, ProductType, RemoveAssembly,
+        RemoveAssmInstr, RemovePart, RemovePartByText, RemovePartInstr, RequiredPart, RequiredPartBOM, RoutingCode, SetPart,
+        SetPartByText, ShapeAdvancedFunction, StartingBay
     }
 
     /// <summary>
@@ -102,7 +206,21 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
         SetItemNumber,
 
-        RunCustAction
+        RunCustAction,
+
+        Pass,
+
+        // Named by 034's templates logic (appended).
+        AddPart,
+        JusticeCheckAllFutureOptions,
+        JusticeRemoveAllFutureOptions,
+        NotExistsBeginList,
+        NotExistsEndList,
+        RemovePart,
+        RequireAnswer,
+        // Named by 147's BOM generator logic (appended).
+        AddCustomValue, AppendStr, Decrease, Equal, Exit, Increase, Increment, Multiply, PrefixStr, Remove, RemoveGrilles,
+        DoNothing = None, NoAction = None
     }
 
     public enum ShapeGroups
@@ -118,7 +236,11 @@ namespace WeltaRiaEditor.PKScriptGenerator
         NotSpecified = 0,
         MultiChoiceAnswer,
         FreeText,
-        FreeNumeric
+        FreeNumeric,
+
+        // Named by 034's templates logic (appended).
+        Selected,
+        NotSelected
     }
 
     public enum CustomFunctionTypes
@@ -130,7 +252,18 @@ namespace WeltaRiaEditor.PKScriptGenerator
         PricingValue,
         BOMCondition,
         BOMValue,
-        PricingAction
+        PricingAction,
+
+        // Named by 034's templates logic (appended).
+        ConditionString,
+        ConditionInt,
+        ConditionBool,
+        FunctionInt,
+        FunctionString,
+        FunctionPriceCall,
+        BOMValueFunctionString,
+        // Named by 147's BOM generator logic (appended).
+        Window
     }
 
     public enum PriceModTypes
@@ -344,7 +477,9 @@ namespace WeltaRiaEditor.PKScriptGenerator
         GrillePattern,
         Dimension,
         SecondaryTarget,
-        TableLookup
+        TableLookup,
+        // Named by 147's BOM generator logic (appended).
+        CustomFunction, RangeLookupTable, Series
     }
 
     /// <summary>

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Text;
 
-using WeltaRia.PKLibrary.CommonConstants;
 
 namespace WeltaRiaEditor.PKScriptGenerator
 {
@@ -758,7 +757,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     break;
             }
             // Rounding applies to the combined result, right before it is stored.
-            if (rule.RoundingDirection != RoundingDirections.NotSpecified)
+            if (rule.RoundingDirection != RoundingDirections.None)
             {
                 sb.Append(m_sIndent + "fVal = " +
                     "Round(fVal");
@@ -1320,10 +1319,10 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     case PricingLookupQuestionTypes.Template:
                         switch (PLQ.TemplateType)
                         {
-                            case WeltaRia.TemplateTypes.BasePriceFactor:
+                            case WeltaRia.TemplateTypes.BaseProductType:
                                 strVarFullName = VAR_BASEPTYPE;
                                 break;
-                            case WeltaRia.TemplateTypes.PricingConfiguration:
+                            case WeltaRia.TemplateTypes.ProductConfiguration:
                                 strVarFullName = VAR_PCONF;
                                 break;
                             case WeltaRia.TemplateTypes.ProductType:

@@ -157,7 +157,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 // Only the lookup type is concatenated, from an enum value cast to int; the price
                 // book goes in as a parameter.
                 strSQL = "SELECT * FROM PricingLookups WHERE PriceBookID = @PriceBookID" +
-                    " AND LookupType = " + ((int)PricingLookupTypes.RangePricing).ToString();
+                    " AND LookupType = " + ((int)PricingLookupTypes.Range).ToString();
 
                 SqlCommand PPlusCmd = new SqlCommand(strSQL, PPlusSQL);
                 PPlusCmd.Parameters.AddWithValue("@PriceBookID", PriceBookID);

@@ -1,15 +1,13 @@
 using System;
 using System.Collections.Generic;
-using ZALDETIA.TELDATORCore.Definition;
-using ZALDETIA.TELDATORCore.Contract;
 using ZALDETIA.TELDATORCore.Elements.Scene;
-using ZALDETIA.TELDATORCore.CoreRoutines;
 using System.Data.SqlClient;
 using System.Data;
 using System.CodeDom;
 using System.CodeDom.Compiler;
 using Microsoft.VisualBasic;
 using System.IO;
+using ZALDETIA.TELDATORCore;
 using ZALDETIA.TELDATORCore.Elements.Model;
 using WeltaRia;
 
@@ -356,7 +354,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 sScript = (string)objScript;
                 
                 // If there are multiple platforms and the DB is developed on windows, script might be missing linebreaks
-                sScript = sScript.FixNewlines();
+                sScript = SourceCodeHelper.FixNewlines(sScript);
                 if (bClearScript)
                     sScript = ClearScript(sScript);
                 // Components are applied in list order, each to the output of the one before.
@@ -489,7 +487,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
         /// </summary>
         private string ClearScript(string FullScript)
         {
-            int iEndHeader = FullScript.IndexOfInsideFirstClass();
+            int iEndHeader = SourceCodeHelper.IndexOfInsideFirstClass(FullScript);
             return FullScript.Substring(0, iEndHeader) + Environment.NewLine + "End Class" + Environment.NewLine;
         }
         private void ThrowMessageEvent(string Msg)

@@ -18,18 +18,18 @@ namespace WeltaRiaEditor.PKScriptGenerator
 		/// </summary>
 		public SimpleRule()
 		{
-			ProductType = ProductTypes.TYPE_UNDEFINED;
-			BaseProductType = ProductTypes.TYPE_UNDEFINED;
-			Shape = WindowTypes.NoWindow;
+			ProductType = ProductTypes.NotSpecified;
+			BaseProductType = ProductTypes.NotSpecified;
+			Shape = WindowTypes.NotSet;
 			SeriesID = SERIES_NOTSPECIFIED;
 			ProductConfiguration = PCONF_NULL;
 			ShapeGroup = ShapeGroups.NotSpecified;
 			Source = null;
 			Target = null;
 			Action = SRActions.None;
-			WindowLocation = StandardWindowLocations.Undefined;
-			TargetProductType = ProductTypes.TYPE_UNDEFINED;
-			TargetShape = WindowTypes.NoWindow;
+			WindowLocation = StandardWindowLocations.NotSpecified;
+			TargetProductType = ProductTypes.NotSpecified;
+			TargetShape = WindowTypes.NotSet;
 			CustomSizing = CustomSizings.NotSpecified;
 			CustomConditionFunctionID = CUSTOM_FUNCTION_NOTSPECIFIED;
 			CustomActionFunctionID = CUSTOM_FUNCTION_NOTSPECIFIED;

@@ -3,7 +3,6 @@ using System.Data;
 using System.Data.SqlClient;
 
 using WeltaRia;
-using WeltaRiaEditor.DataAccess;
 
 namespace WeltaRiaEditor.PKScriptGenerator
 {
@@ -935,7 +934,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     }
 
                     //needed to check DB schema versions here, or this fails on any projects less than 3.8.7.
-                    if ((int)DataAccess.DataAccess.DBSchema(sPPlusConnection) >= 38 && !System.Convert.IsDBNull(oRow["VisibilityCondition"]))
+                    if ((int)DataAccess.DBSchema(sPPlusConnection) >= 38 && !System.Convert.IsDBNull(oRow["VisibilityCondition"]))
                     {
                         this.bCheckVisibility = (bool)oRow["VisibilityCondition"];
                     }

@@ -1,8 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;
-using WeltaRiaEditor.CommonLibrary;
-using WeltaRiaEditor.ClassLibrary;
 
 namespace WeltaRiaEditor.PKScriptGenerator
 {

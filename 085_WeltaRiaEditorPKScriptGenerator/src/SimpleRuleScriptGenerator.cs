@@ -1109,7 +1109,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 sbCondition.Append(oVar.FullVariableName + " " + GetConditionTypeCharacter(rule.ConditionTypes.SeriesCondition) + " " + rule.SeriesID);
             }
 
-            if (rule.ProductConfiguration != ProductConfigurations.NotSet)
+            if (rule.ProductConfiguration != ProductConfigurations.NotSpecified)
             {
                 oVar = m_UnitOrSubunitVariables.FindVariable(VAR_PCONF);
                 oVar.Used = true;
@@ -1125,9 +1125,9 @@ namespace WeltaRiaEditor.PKScriptGenerator
                 sbCondition.Append(oVar.FullVariableName + " " + GetConditionTypeCharacter(rule.ConditionTypes.WindowLocationCondition) + " StandardWindowLocations." + rule.WindowLocation.ToString());
             }
 
-            // MatchAny means custom sizing is not a criterion. Otherwise the integer value of the
+            // NotSpecified means custom sizing is not a criterion. Otherwise the integer value of the
             // enum is compared, and WindowInfo.ToScript computes that same integer for the window.
-            if ((int)rule.CustomSizing != (int)CustomSizingCondition.MatchAny)
+            if ((int)rule.CustomSizing != (int)CustomSizings.NotSpecified)
             {
                 oVar = m_UnitOrSubunitVariables.FindVariable(VAR_CSIZING);
                 oVar.Used = true;
@@ -2011,8 +2011,6 @@ namespace WeltaRiaEditor.PKScriptGenerator
                     break;
 
                 case QuestionTypes.MultipleChoice:
-                // The untyped value 3 is handled exactly like a multiple-choice question.
-                case (QuestionTypes)3:
 
                     // The app config flag is used only when the library object and its config
                     // exist. Otherwise the answer is applied with False.
@@ -2616,18 +2614,18 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
                     sb.AppendLine(m_sIndent + "If bCustomWidth And bCustomHeight Then");
                     sb.AppendLine(m_sIndent + INDENT_ONCE + sTmpVar.VariableName + " = " +
-                        ((int)CustomSizingCondition.MatchBoth).ToString());
+                        ((int)CustomSizings.CustomBoth).ToString());
                     sb.AppendLine(m_sIndent + "ElseIf bCustomWidth Then");
                     sb.Append(m_sIndent + INDENT_ONCE + sTmpVar.VariableName + " = ");
-                    sb.AppendLine(((int)CustomSizingCondition.MatchCallWidth).ToString());
+                    sb.AppendLine(((int)CustomSizings.CustomWidth).ToString());
 
                     sb.AppendLine(m_sIndent + "ElseIf bCustomHeight Then");
                     sb.Append(m_sIndent + INDENT_ONCE + sTmpVar.VariableName + " = ");
-                    sb.AppendLine(((int)CustomSizingCondition.MatchCallHeight).ToString());
+                    sb.AppendLine(((int)CustomSizings.CustomHeight).ToString());
 
                     sb.AppendLine(m_sIndent + "Else");
                     sb.Append(m_sIndent + INDENT_ONCE + sTmpVar.VariableName + " = ");
-                    sb.AppendLine(((int)CustomSizingCondition.MatchNeither).ToString());
+                    sb.AppendLine(((int)CustomSizings.None).ToString());
                     sb.AppendLine(m_sIndent + "End If");
                 }
 

@@ -6,10 +6,9 @@ namespace WeltaRia
 	using System.Linq;
 	using System.Text;
 
-	using Calendar;
 	using CommonLibrary;
 	using CommonLibrary.Brands;
-	using CommonLibrary.CustomerPriceItem;
+	using static CommonLibrary.CustomerPriceItem;
 	using CommonLibrary.Inventory;
 	using CommonLibrary.NameValue;
 	using CommonLibrary.Quotation;
@@ -513,7 +512,7 @@ namespace WeltaRia
 						nv.Name = nv.Name.Replace("/", "_");
 						nv.Name = nv.Name.Replace("<", "_");
 						nv.Name = nv.Name.Replace(">", "_");
-						myXmlTextWriter.WriteStartElement(CommonLibrary.XmlUtilities.SanitizeXMLElementName(nv.Name));
+						myXmlTextWriter.WriteStartElement(XmlUtilities.SanitizeXMLElementName(nv.Name));
 						myXmlTextWriter.WriteString(nv.Value);
 						myXmlTextWriter.WriteEndElement();
 					}

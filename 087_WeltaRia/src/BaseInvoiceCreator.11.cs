@@ -11,7 +11,7 @@ using DorroTo.RenderControl.Primes;
 
 namespace WeltaRia
 {
-    public partial class BaseInvoiceCreator : IInvoiceCreator.IInvoiceCreator
+    public partial class BaseInvoiceCreator : ZALDETIA.IInvoiceCreator.IInvoiceCreator
     {
         #region Methods
 
@@ -50,9 +50,9 @@ namespace WeltaRia
             // names and no priced cost.
             if (m_oDataAccess != null)
             {
-                oService = m_oDataAccess.GetAllTouchTimeData(TouchTimesContext.Service, m_iLicenseUser);
-                oComponent = m_oDataAccess.GetAllTouchTimeData(TouchTimesContext.Component, m_iLicenseUser);
-                oProblem = m_oDataAccess.GetAllTouchTimeData(TouchTimesContext.Problem, m_iLicenseUser);
+                oService = m_oDataAccess.GetAllTouchTimeData(TouchTimesContext.TouchTimeServices, m_iLicenseUser);
+                oComponent = m_oDataAccess.GetAllTouchTimeData(TouchTimesContext.TouchTimeComponents, m_iLicenseUser);
+                oProblem = m_oDataAccess.GetAllTouchTimeData(TouchTimesContext.TouchTimeProblems, m_iLicenseUser);
                 oReasonCode = m_oDataAccess.GetReasonCodes(false, false, false, false, true, false);
             }
             foreach (CommonLibrary.LineItemTouchTime lTTime in oLineItem.TouchTimes)

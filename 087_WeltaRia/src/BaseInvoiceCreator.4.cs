@@ -7,12 +7,7 @@ using System.Drawing.Imaging;
 using System.IO;
 using System.Linq;
 using System.Xml.Serialization;
-using ZALDETIA.CommonLibrary.Modifiers;
-using ZALDETIA.CommonLibrary.Payments;
-using ZALDETIA.CommonLibrary.PriceManagement.CustomFields;
-using ZALDETIA.ResourceSchedulingClassLibrary.Application.Product;
-using ZALDETIA.WebServicesCommon;
-using DorroTo.RenderControl.Primes.DrawRegion;
+using static DorroTo.RenderControl.Primes.DrawRegion;
 
 namespace WeltaRia
 {
@@ -744,7 +739,7 @@ namespace WeltaRia
                 CommonLibrary.NameValue.clsNameValueVisible namevaluePlaceholder = null;
                 // Groups the price modifiers with the discount modifiers by grouper key. The
                 // dealer price of each grouped modifier then comes from its group.
-                dCustomCurvMods = CommonLibrary.NameValue.ModGroup.Split(PriceMods, DiscountMods, ref namevaluePlaceholder);
+                dCustomCurvMods = CommonLibrary.NameValue.ModGroup.Split(PriceMods, DiscountMods, out namevaluePlaceholder);
             }
 
             foreach (CommonLibrary.NameValue.clsNameValueVisible nValuePriceMods in PriceMods)
@@ -962,7 +957,7 @@ namespace WeltaRia
                     {
                         // Only the first matching relationship is used. With no match, or without
                         // data access, the estimated time is 0.
-                        oTouchTimeRelationship = m_oDataAccess.GetTouchTimeRelationships(oLineItemTouchTime.ComponentID, oLineItemTouchTime.ServiceID, oLineItemTouchTime.ProblemID);
+                        oTouchTimeRelationship = m_oDataAccess.GetTouchTimeRelationships(oLineItemTouchTime.ComponentID, oLineItemTouchTime.ServiceID, oLineItemTouchTime.ProblemID, 0);
                         if (oTouchTimeRelationship.Count > 0)
                         {
                             iTime = m_oDataAccess.GetTouchTime(oTouchTimeRelationship[0].TouchTimeID).Time;

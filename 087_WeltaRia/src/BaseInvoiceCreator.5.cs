@@ -8,7 +8,6 @@ using System.Linq;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.IDataAccess;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.PricingC;
 using ZALDETIA.CommonLibrary.Quotation;
 
 namespace WeltaRia

@@ -1,4 +1,3 @@
-using CommonLibrary;
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -7,8 +6,6 @@ using System.Xml.Serialization;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.User;
-using ClientIDTypes = ZALDETIA.CommonLibrary.ClientIDTypes;
-using Globals = ZALDETIA.CommonLibrary.Globals;
 
 namespace WeltaRia
     {

@@ -7,11 +7,10 @@ using System;
 using System.Collections.Generic;
 using System.Xml;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.ExtraFields;
 
 namespace WeltaRia
 {
-	public partial class BaseInvoiceCreator : IInvoiceCreator.IInvoiceCreator
+	public partial class BaseInvoiceCreator : ZALDETIA.IInvoiceCreator.IInvoiceCreator
 	{
 		protected virtual void WriteLineItemMasters(XmlWriterValidationWrapper myXmlTextWriter, clsQuotation QuoteData)
 		{

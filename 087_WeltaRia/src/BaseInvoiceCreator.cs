@@ -5,15 +5,9 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.DealerVendor;
-using ZALDETIA.Services.CalendarService;
-using CalendarApptStatus = ZALDETIA.Services.CalendarService.CalendarApptStatus;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.Services.Util;
-using ZALDETIA.CommonLibrary.Extensions;
-using ZALDETIA.CommonLibrary.Caching;
 using ZALDETIA.IInvoiceCreator;
 using ResourceSchedulingClassLibrary;
-using ZALDETIA.Services.Data;
 
 namespace WeltaRia
 {

@@ -1,6 +1,5 @@
 using System;
 using System.Xml;
-using ZALDETIA.CommonLibrary.AppGlobals;
 
 namespace WeltaRia.XMLCustomImport
 {

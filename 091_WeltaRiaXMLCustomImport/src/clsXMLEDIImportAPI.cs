@@ -21,7 +21,7 @@ using ZALDETIA.CallOldParadigm;
 namespace WeltaRia.XMLCustomImport
 {
     [Serializable]
-    public class clsXMLEDIImportAPI
+    public class clsXMLEDIImportAPI : WeltaRia.CustomImport.ACustomEDIImport
     {
         #region Fields
         string m_sApplicationPath;
@@ -134,6 +134,34 @@ namespace WeltaRia.XMLCustomImport
         }
 
         public clsXMLEDIImportAPI() :this(string.Empty) { }
+        #endregion
+
+        #region ACustomEDIImport
+        /// <summary>
+        /// The client's XML EDI import (its XMLCustomEDIAssembly and XMLCustomEDIClass): the user picks the XML file, its
+        /// quotes are made with the client's own application object and saved, and the import's report is shown.
+        /// </summary>
+        public override void Run(ApplicationObject.clsApplicationObject AppObject)
+        {
+            this.oAppObject = AppObject;
+            using (System.Windows.Forms.OpenFileDialog dialog = new System.Windows.Forms.OpenFileDialog { Filter = "XML files (*.xml)|*.xml|All files (*.*)|*.*" })
+            {
+                if (dialog.ShowDialog() != System.Windows.Forms.DialogResult.OK)
+                    return;
+                // the client is logged in: its data access stays; an application object without one gets it here
+                if (this.oAppObject.RemoteDataAccessSQL == null)
+                    this.Initialize();
+                else
+                    this.lReport = new List<string>();
+                System.Windows.Forms.MessageBox.Show(this.ImportXMLQuote(dialog.FileName), "XML EDI Import");
+            }
+        }
+
+        /// <summary>The quotes the import saved.</summary>
+        public override ArrayList QuoteIDs
+        {
+            get { return new ArrayList(this.lQuoteIDs); }
+        }
         #endregion
 
         #region Internal Classes
@@ -1015,7 +1043,7 @@ namespace WeltaRia.XMLCustomImport
 
             // The configuration may be rewritten by FixUnitConfig, and this happens before
             // pricing. The reason list and compression flag it returns are not used.
-            oLIM.UnitConfiguration = ZALDETIA.CommonLibrary.Hashing.UnitConfigHash.FixUnitConfig(oLIM, oLIM.UnitConfiguration, ref sReasonList, ref blnCompressUnitConfiguration);
+            oLIM.UnitConfiguration = ZALDETIA.CommonLibrary.Hashing.UnitConfigHash.FixUnitConfig(oLIM, oLIM.UnitConfiguration, ref sReasonList, out blnCompressUnitConfiguration);
             //update margin
             Pricing.UpdateMargin(oLIM,
                                  qo.CustomerPriceItems,

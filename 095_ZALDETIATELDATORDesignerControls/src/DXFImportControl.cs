@@ -14,6 +14,7 @@ using WeltaRia.PKLibrary;
 using LineComponent = WeltaRia.PKLibrary.LineComponent;
 using RadiusComponent = WeltaRia.PKLibrary.RadiusComponent;
 using IComponent = WeltaRia.PKLibrary.IComponent;
+using ComponentTypes = WeltaRia.PKLibrary.ComponentTypes;
 
 namespace ZALDETIA.TELDATORDesigner.Controls
 {

@@ -15,7 +15,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
     using ZALDETIA.TELDATORCore;
     using ZALDETIA.TELDATORCore.Elements.Model;
     using ZALDETIA.TELDATORDesigner.Controls.Forms;
-    using TELDATORDesigner.Controls.Properties;
+    using global::TELDATORDesigner.Controls.Properties;
 
     /// <summary>
     /// ComVisible is needed because the control is set as the browser's ObjectForScripting, and the

@@ -1230,7 +1230,7 @@ namespace WeltaRia.LineItemOptions
 			// Drawing export runs even when the unit XML was null, as long as the quote status
 			// matches.
 			if (config.ExportLineItemImagesStatus == quoteStatus &&
-			   config.ExportLineItemImagesMethod != LineItemImageExportMethod.None)
+			   config.ExportLineItemImagesMethod != (int)LineItemOptionsConfig.ExportLineItemImagesMethodType.None)
 			{
 
 				#region Add QuoteX Unit Drawings as elements

@@ -2283,7 +2283,14 @@ namespace ZALDETIA.PartsConfigurator
             {
                 // Enumerates only top-level windows of the current thread. Child controls are
                 // reached through their parents being disposed.
-                UnsafeNativeMethods.EnumThreadWindows(SafeNativeMethods.GetCurrentThreadId(), new NativeMethods.EnumThreadWindowsCallback(Callback), NativeMethods.NullHandleRef);
+                try
+                {
+                    UnsafeNativeMethods.EnumThreadWindows(SafeNativeMethods.GetCurrentThreadId(), new NativeMethods.EnumThreadWindowsCallback(Callback), NativeMethods.NullHandleRef);
+                }
+                // Windows' calls are missing under Mono: there are no native windows of the thread to go through.
+                catch (Exception ex) when (ex is DllNotFoundException || ex is EntryPointNotFoundException)
+                {
+                }
             }
 
             private static bool Callback(IntPtr hWnd, IntPtr lparam)

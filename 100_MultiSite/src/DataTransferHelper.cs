@@ -6,7 +6,7 @@ using ZALDETIA.CommonLibrary;
 using System.Collections;
 using System.Collections.Generic;
 using System.Xml;
-using ZALDETIA.CommonLibrary.Encryption;
+using WeltaRia.WebCommon.Encryption;
 
 namespace MultiSite
 {

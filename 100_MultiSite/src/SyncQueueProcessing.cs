@@ -3,7 +3,6 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Data.SqlTypes;
 using System.Xml;
-using CommLibrary;
 
 namespace MultiSite
 {
@@ -332,9 +331,9 @@ namespace MultiSite
                         string stCommand = "Syncing table = " + syncArgs.Table + "; ID = "
                             + primaryKeyValue + "; size " + BinaryFile.Length + " bytes";
                         this.m_oRemotingObject.SendMessageToClients(
-                            syncArgs.DestinationMachine, CommArgs.MessageTypeEnum.Text, stCommand);
+                            syncArgs.DestinationMachine, CommArgs.MessageTypeEnum.PlainText, stCommand);
                         this.m_oRemotingObject.SendMessageToClients(
-                            syncArgs.DestinationMachine, CommArgs.MessageTypeEnum.Binary, BinaryFile);                        
+                            syncArgs.DestinationMachine, CommArgs.MessageTypeEnum.SerializedSqlRecords, BinaryFile);                        
                     }
                     else
                     {
@@ -418,7 +417,7 @@ namespace MultiSite
 
         private void m_oRemotingObject_OnMessageReceived(CommArgs e)
         {
-            if (e.MessageType == CommArgs.MessageTypeEnum.Binary)
+            if (e.MessageType == CommArgs.MessageTypeEnum.SerializedSqlRecords)
             {
                 string stSerializedData =
                     DataTransferHelper.GetUnZippedString(e.ByteArray, "ZIP_PASSWORD_PLACEHOLDER");

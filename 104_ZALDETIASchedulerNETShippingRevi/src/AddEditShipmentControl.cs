@@ -24,7 +24,6 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 	#endregion
 
 	#region SchedulerNET Assemblies
-	using ZALDETIA.SchedulerNET.Util;
 	#endregion
 
 	public class AddEditShipmentControl : System.Windows.Forms.UserControl

@@ -13,19 +13,12 @@ using System.Xml.Serialization;
 using System.Data.SqlTypes;
 
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.Security;
 using ZALDETIA.View;
-using ZALDETIA.View.DataAccess;
-using ZALDETIA.WorkOrderView.DataAccess;
 
-using ApplicationConfigurationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.CommonLibraryNET;
 using ZALDETIA.Errorhandler;
 using MultiSite;
-using ZALDETIA.ReportingAR;
-using AssetReportDef;
 using ZALDETIA.SchedulerNET.ShippingRevised.Properties;
 using ActiveReport = ZALDETIA.CommonLibrary.ActiveReport;
 

@@ -21,10 +21,7 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.SchedulerNET.ReportingAR;
-using ZALDETIA.WorkOrderView;
 using DorroTo.GroupGrid;
-using ZALDETIA.SchedulerNET.Tracking;
 using ZALDETIA.SchedulerNET.ToUser;
 #endregion
 

@@ -8,8 +8,6 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.Errorhandler;
-using ZALDETIA.SchedulerNET.DataAccess;
-using CommonLibrary;
 
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {

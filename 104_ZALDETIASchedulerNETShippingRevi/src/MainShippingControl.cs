@@ -2,11 +2,7 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 
-using ZALDETIA.Language;
-using ZALDETIA.Search;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.DataAccess;
-using ZALDETIA.Services;
 using ZALDETIA.SchedulerNET.Preference;
 using CommonLibrary = ZALDETIA.CommonLibrary;
 using ZALDETIA.View;

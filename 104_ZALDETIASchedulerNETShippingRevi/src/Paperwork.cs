@@ -8,7 +8,6 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using System.Xml;
 using ZALDETIA.SchedulerNET;
-using ZALDETIA.SchedulerNET.DataAccess;
 using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.View;
 using ZALDETIA.Errorhandler;

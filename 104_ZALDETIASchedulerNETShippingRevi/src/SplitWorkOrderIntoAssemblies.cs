@@ -7,7 +7,6 @@ using System.Text;
 
 using ZALDETIA.Errorhandler;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.Data;
 
 namespace ZALDETIA.SchedulerNET.ShippingRevised
 {

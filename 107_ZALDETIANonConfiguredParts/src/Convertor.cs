@@ -9,8 +9,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.NonConfiguredParts.Data;
-using ParadigmSqlRetry;
-using LogUtility;
 
 namespace ZALDETIA.NonConfiguredParts
 {

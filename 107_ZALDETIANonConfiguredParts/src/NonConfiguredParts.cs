@@ -32,7 +32,7 @@ using FENMERO.ParadigmSqlRetry.SqlServer;
 namespace ZALDETIA.NonConfiguredParts
 {
     #region NonConfiguredParts
-    public class NonConfiguredParts
+    public partial class NonConfiguredParts
         : MarshalByRefObject
         , IConfigurator
     {
@@ -399,8 +399,15 @@ namespace ZALDETIA.NonConfiguredParts
             /// </summary>
             public static void Cleanup()
             {
-                NonConfiguredParts.UnsafeNativeMethods.EnumThreadWindows(NonConfiguredParts.SafeNativeMethods.GetCurrentThreadId(), Callback,
-                NonConfiguredParts.NativeMethods.NullHandleRef);
+                try
+                {
+                    NonConfiguredParts.UnsafeNativeMethods.EnumThreadWindows(NonConfiguredParts.SafeNativeMethods.GetCurrentThreadId(), Callback,
+                    NonConfiguredParts.NativeMethods.NullHandleRef);
+                }
+                // Windows' calls are missing under Mono: there are no native windows of the thread to go through.
+                catch (Exception ex) when (ex is DllNotFoundException || ex is EntryPointNotFoundException)
+                {
+                }
             }
             private static bool Callback(System.IntPtr hWnd, System.IntPtr lparam)
             {
@@ -599,9 +606,8 @@ namespace ZALDETIA.NonConfiguredParts
                     //Get the Directory Path where the assembly is loaded
                     //This will be the Configurator Folder
                     string strPkPath = System.Reflection.Assembly.GetExecutingAssembly().Location;
-                    // Keeps everything before the last backslash, which is the folder holding this
-                    // assembly.
-                    strPkPath = strPkPath.Substring(0, strPkPath.LastIndexOf("\\"));
+                    // Keeps the folder holding this assembly.
+                    strPkPath = Path.GetDirectoryName(strPkPath);
                     //Create the PK Path
                     string strPKPath1 = strPkPath + "\\" + "PK" + pkversionnum.ToString() + "\\" + "ParadigmPlusNonConfig.mdb";
                     oDA.Initialize(strPKPath1, preferencesList, sUserObj, dtEffectiveDate);
@@ -732,7 +738,7 @@ namespace ZALDETIA.NonConfiguredParts
         {
             //This will be the Configurator Folder
             string strConfigurator = System.Reflection.Assembly.GetExecutingAssembly().Location;
-            strConfigurator = strConfigurator.Substring(0, strConfigurator.LastIndexOf("\\"));
+            strConfigurator = Path.GetDirectoryName(strConfigurator);
             strConfigurator += "\\" + "TerminalServerPaths.xml";
             if (System.IO.File.Exists(strConfigurator))
             {
@@ -1764,7 +1770,7 @@ namespace ZALDETIA.NonConfiguredParts
                 //Get the Directory Path where the assembly is loaded
                 //This will be the Configurator Folder
                 sConfiguratorPath = Assembly.GetExecutingAssembly().Location;
-                sConfiguratorPath = sConfiguratorPath.Substring(0, sConfiguratorPath.LastIndexOf("\\"));
+                sConfiguratorPath = Path.GetDirectoryName(sConfiguratorPath);
             }
 
             var oDirectoryInfo = new System.IO.DirectoryInfo(sConfiguratorPath);

@@ -20,6 +20,9 @@ using WeltaRia.DaltaRix;
 using WeltaRia.ProgrammingPoints;
 
 using ZALDETIA.User;
+using ConfiguratorStruct = ZALDETIA.CommonLibrary.ConfiguratorStruct;
+using DaltaRix = WeltaRia.DaltaRix;
+using Encryption = WeltaRia.WebCommon.Encryption;
 
 namespace ZALDETIA.Tools.Testing
 {
@@ -201,11 +204,12 @@ namespace ZALDETIA.Tools.Testing
 				m_oUser.LocalMode = false;
 
 				//attempt authentication
-				LoginStatus status = m_oAuthenticate.AuthenticateUser(m_oUser); //remote authentication
+				LoginStatus status = m_oAuthenticate.AuthenticateUser(m_oUser, null, AuthApplications.CenterPoint); //remote authentication
 
-				// Both online and offline logins count as authenticated. Initialize runs before
-				// the flag is set, so a throw there leaves the user unauthenticated.
-				if (status == LoginStatus.AuthenticatedOnline || status == LoginStatus.AuthenticatedOffline)
+				// A login that goes through (also with the password about to expire) counts as
+				// authenticated. Initialize runs before the flag is set, so a throw there leaves the
+				// user unauthenticated.
+				if (status == LoginStatus.Success || status == LoginStatus.SuccessButPasswordAboutToExpire)
 				{
 					Initialize();
 					m_bUserAuthenticated = true;
@@ -333,7 +337,7 @@ namespace ZALDETIA.Tools.Testing
 
 			try
 			{
-				clsQuotation quote = m_oSQO.LoadQuote(QuoteID, true, false, m_oAppObject.AppConfig.ApplicationName);
+				clsQuotation quote = m_oSQO.LoadQuote(QuoteID, true, false, m_oAppObject.AppConfig.ApplicationName, true);
 				if (quote != null)
 				{
 					return quote;
@@ -853,7 +857,7 @@ namespace ZALDETIA.Tools.Testing
 				oLIM.UnitConfiguration = sConfig;
 
 				//Change the new hashcode with the new configuration
-				oLIM.UnitConfigurationHashCode = (Int32)Encryption.Hash.CalculateQuoteHashAsText(oLIM.UnitConfiguration, QuoteHashCodeType.UnitConfigurationHashCode, QuoteToAlter.HashCodeTypeVersion);
+				oLIM.UnitConfigurationHashCode = Encryption.Hash.CalculateQuoteHashAsText(oLIM.UnitConfiguration, QuoteHashCodeType.UnitConfiguration, QuoteToAlter.HashCodeTypeVersion);
 				// The check digit is the character length of the new configuration text.
 				oLIM.UnitConfigurationHashCheckDigit = oLIM.UnitConfiguration.Length;
 			}
@@ -1171,7 +1175,7 @@ namespace ZALDETIA.Tools.Testing
 			try
 			{	
 				DaltaRix.QuoteDownloadBusinessLogic dl = new DaltaRix.QuoteDownloadBusinessLogic(m_oAppObject.AppConfig, m_oAppObject.User, m_oAppObject.LocalDataAccess, m_oAppObject.User.UserID);
-				status = dl.LoadTestDownloadQuote(QuoteID, false, ref quote, ref sResultMsg);
+				status = dl.LoadTestDownloadQuote(QuoteID, false, out quote, out sResultMsg);
 			}
 			catch (Exception e)
 			{
@@ -1296,7 +1300,7 @@ namespace ZALDETIA.Tools.Testing
 					clsAuthenticate auth = new clsAuthenticate(m_oAppObject.RemoteDataAccess, m_oAppObject.LocalDataAccess, 
 						(ILoginConfiguration)m_oAppObject.AppConfig, m_oAppObject.RemoteDataAccessSQL, m_oAppObject, programmingPoints);
 					clsUser user = m_oAppObject.User;
-					auth.SyncronizeUser(user);
+					auth.SyncronizeUser(user, null, false, true);
 				}
 				else
 				{
@@ -1363,8 +1367,9 @@ namespace ZALDETIA.Tools.Testing
 						//The manifest result is not used
 						string sResult = string.Empty;
 
-						autoLib.Session_ID = session_id;
-						if(!autoLib.GetServerManifest(ref sResult, userid))
+						autoLib.SessionID = session_id;
+						bool isAutoloaderDisabled = false;
+						if(!autoLib.GetServerManifest(ref sResult, userid, ref isAutoloaderDisabled))
 						{
 							this.m_sLastError = "GetServerManifest Failed:";
 						}

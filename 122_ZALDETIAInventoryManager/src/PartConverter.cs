@@ -515,7 +515,7 @@ namespace ZALDETIA.InventoryManager
             // Reset location
             cbLocationTo.Items.Clear();
             cbLocationTo.Text = "Select location...";
-            foreach (ItemLocation loc in (System.Collections.ArrayList)m_oConvertToItem.ItemLocations)
+            foreach (ItemLocation loc in m_oConvertToItem.ItemLocations)
             {
                 cbLocationTo.Items.Add(loc.Branch);
             }
@@ -651,7 +651,7 @@ namespace ZALDETIA.InventoryManager
             {
                 tPartFrom.Text = m_oConvertFromItem.Code;
                 tDescFrom.Text = m_oConvertFromItem.Description;
-                foreach (ItemLocation loc in (System.Collections.ArrayList)m_oConvertFromItem.ItemLocations)
+                foreach (ItemLocation loc in m_oConvertFromItem.ItemLocations)
                 {
                     cbLocationFrom.Items.Add(loc.Branch);
                 }

@@ -7,6 +7,7 @@ namespace ZALDETIA.InventoryManager
 
 	using ZALDETIA.Errorhandler;
 	using ZALDETIA.ApplicationObject;
+	using ZALDETIA.InventoryManager.CommonLibrary;
 
 	/// <summary>
 	/// Helper class for PartConverter
@@ -57,12 +58,11 @@ namespace ZALDETIA.InventoryManager
 		{
 			InventoryItem oItem = null;
 			FormSearch formSearch = new FormSearch(DataAccess,
-                AppObject.AppConfig,
-				CallMenuTypes.NONE, ClsAppObject);
+				CallMenuTypes.NONE);
 			formSearch.ShowDialog(sender);
 			if (formSearch.DialogResult == DialogResult.OK)
 			{
-                List<string> ItemIDs = formSearch.SelectedItemIDs;
+                List<string> ItemIDs = formSearch.SelectedItemMasterIDs.ConvertAll(id => id.ToString());
                 // When several items are selected, only the first is used.
                 if (ItemIDs.Count > 0)
                 {

@@ -6,7 +6,6 @@ using ZALDETIA.PartsConfigurator.Data;
 using System.ComponentModel;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using ZALDETIA.CommonLibrary.Extensions;
 using System;
 #endregion
 

@@ -15,9 +15,10 @@ using System.Xml;
 
 using WeltaRia;
 using WeltaRia.PKLibrary;
-using WeltaRia.PKLibrary.SharedLibrary;
+using static WeltaRia.PKLibrary.SharedLibrary;
 
 using DorroTo.RenderControl;
+using Primes = DorroTo.RenderControl.Primes;
 
 using ZALDETIA.TELDATORCore.Elements.Component;
 using ZALDETIA.TELDATORCore.Elements.Model;
@@ -729,7 +730,7 @@ namespace ZALDETIA.TELDATORCore
             if (SourceConnection.State == ConnectionState.Open)
             {
                 IDbCommand dbCommand = SourceConnection.CreateCommand();
-                dbCommand.CommandText = "SELECT ID, Name FROM TELDATORModels WHERE Type = " + ((int)ModelTypes.Simple).ToString() + " ORDER BY Name";
+                dbCommand.CommandText = "SELECT ID, Name FROM TELDATORModels WHERE Type = " + ((int)ModelTypes.SimpleModel).ToString() + " ORDER BY Name";
                 IDataReader sr = dbCommand.ExecuteReader();
                 // An empty result leaves SourceModels untouched and returns false; it is cleared
                 // only once a first row is read.
@@ -768,7 +769,7 @@ namespace ZALDETIA.TELDATORCore
             if (SourceConnection.State == ConnectionState.Open)
             {
                 IDbCommand dbCommand = SourceConnection.CreateCommand();
-                dbCommand.CommandText = "SELECT ID, Name FROM TELDATORModels WHERE Type = " + ((int)ModelTypes.Complex).ToString() + " ORDER BY Name";
+                dbCommand.CommandText = "SELECT ID, Name FROM TELDATORModels WHERE Type = " + ((int)ModelTypes.ComplexModel).ToString() + " ORDER BY Name";
                 IDataReader sr = dbCommand.ExecuteReader();
                 if (sr.Read())
                 {
@@ -805,7 +806,7 @@ namespace ZALDETIA.TELDATORCore
             if (SourceConnection.State == ConnectionState.Open)
             {
                 IDbCommand dbCommand = SourceConnection.CreateCommand();
-                dbCommand.CommandText = "SELECT * FROM TELDATORModels WHERE Type = " + ((int)ModelTypes.Simple).ToString();
+                dbCommand.CommandText = "SELECT * FROM TELDATORModels WHERE Type = " + ((int)ModelTypes.SimpleModel).ToString();
                 IDataReader sr = dbCommand.ExecuteReader();
                 if (sr.Read())
                 {
@@ -855,7 +856,7 @@ namespace ZALDETIA.TELDATORCore
             if (SourceConnection.State == ConnectionState.Open)
             {
                 IDbCommand dbCommand = SourceConnection.CreateCommand();
-                dbCommand.CommandText = "SELECT * FROM TELDATORModels WHERE Type = " + ((int)ModelTypes.Complex).ToString();
+                dbCommand.CommandText = "SELECT * FROM TELDATORModels WHERE Type = " + ((int)ModelTypes.ComplexModel).ToString();
                 IDataReader sr = dbCommand.ExecuteReader();
                 if (sr.Read())
                 {

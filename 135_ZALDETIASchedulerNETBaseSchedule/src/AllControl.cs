@@ -7,8 +7,6 @@ using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.InventoryManager;
 using ZALDETIA.View;
-using ZALDETIA.SchedulerDataAccess;
-using ZALDETIA.SchedulerConfiguration;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {

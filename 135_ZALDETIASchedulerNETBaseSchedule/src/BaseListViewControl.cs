@@ -7,13 +7,11 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.View;
 using ZALDETIA.View.ViewGridAdapter;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.SchedulerNET.ViewSecurity;
 using System.Xml;
 using System.IO;
 using DorroTo.GroupGrid;
 using TenTec.Windows.iGridLib;
 using System.Collections.Generic;
-using ZALDETIA.SchedulerNET.Tracking;
 using System.Text;
 using ZALDETIA.SchedulerNET.ToUser;
 

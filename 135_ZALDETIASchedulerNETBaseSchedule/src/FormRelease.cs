@@ -6,7 +6,6 @@ using System.ComponentModel;
 using System.Windows.Forms;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Utility;
 using ZALDETIA.CommonLibrary.NameValue;
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {

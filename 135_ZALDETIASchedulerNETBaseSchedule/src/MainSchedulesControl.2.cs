@@ -2,13 +2,8 @@ using System;
 using System.Collections;
 using System.Windows.Forms;
 
-using ZALDETIA.Data;
-using ZALDETIA.Data.Connections;
 using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.View;
-using ZALDETIA.SchedulerNET.Interface;
-using ZALDETIA.SchedulerNET.IMachineIntegration;
-using ZALDETIA.DataGridExcel;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {

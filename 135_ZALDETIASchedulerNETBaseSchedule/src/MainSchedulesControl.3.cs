@@ -5,17 +5,11 @@ using System.Drawing;
 using System.Windows.Forms;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Enumerations;
 using ZALDETIA.View;
-using ZALDETIA.Security.Classes;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.ReportObject;
-using ZALDETIA.Security;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Scheduling;
 using System.Collections.Generic;
-using ZALDETIA.CommonLibrary.Reports;
-using ZALDETIA.SchedulerNET.FormWorkOrderView;
 using Microsoft.Win32;
 
 

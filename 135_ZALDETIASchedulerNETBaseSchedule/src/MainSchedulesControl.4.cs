@@ -6,8 +6,6 @@ using System.Drawing;
 using System.Windows.Forms;
 using ZALDETIA.View;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.SchedulerNET.ClassLibrary;
-using ZALDETIA.CommonLibrary.Scheduling.CommunicationQueue;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {

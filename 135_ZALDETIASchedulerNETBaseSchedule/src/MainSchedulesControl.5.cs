@@ -10,10 +10,7 @@ using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.User;
-using ZALDETIA.ErrorHandler;
-using ZALDETIA.UI;
 using ZALDETIA.View;
-using ZALDETIA.SchedulerNET.BarCoding;
 using ZALDETIA.Errorhandler;
 
 

@@ -7,20 +7,9 @@ using System.IO;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.View;
-using ZALDETIA.InventoryManager.BusinessLogic;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.SchedulerNET.SchedulerModule;
-using ZALDETIA.SchedulerNET.ShopCalendar;
-using ZALDETIA.SchedulerNET.GUI;
-using ZALDETIA.SchedulerNET.BarCoding;
-using ZALDETIA.SchedulerNET.Tracking;
-using ZALDETIA.SchedulerNET.Configuration;
-using ZALDETIA.SchedulerNET.Configuration.Paginator;
-using ZALDETIA.SchedulerNET.Scheduling;
 using ZALDETIA.SchedulerNET.Preference;
-using ZALDETIA.SchedulerNET.DataAccess;
-using ZALDETIA.SchedulerNET.IMachineIntegration;
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {
 	/// <summary>

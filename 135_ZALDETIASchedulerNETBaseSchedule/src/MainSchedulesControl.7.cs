@@ -2,18 +2,10 @@ using System;
 using System.Drawing;
 using System.Collections;
 using System.Windows.Forms;
-using ZALDETIA.Core.CommonCore;
-using ZALDETIA.Module.BaseReporting;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.DataAccess;
 using ZALDETIA.View;
-using ZALDETIA.CommonLibrary.Factory;
-using ZALDETIA.Interface;
-using ZALDETIA.Module;
-using ZALDETIA.Common;
 using System.Threading;
-using ZALDETIA.Company;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {

@@ -6,22 +6,12 @@ using System.Collections;
 using System.Collections.Generic;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.InventoryManager;
-using ZALDETIA.InventoryManager.BusinessLogic;
 using ZALDETIA.SchedulerNET;
-using ZALDETIA.SchedulerNET.Configuration;
-using ZALDETIA.SchedulerNET.ReportingAR;
-using ZALDETIA.SchedulerNET.DataAccess;
-using ZALDETIA.SchedulerNET.Interface;
 using ZALDETIA.SchedulerNET.Preference;
-using ZALDETIA.SchedulerNET.IMachineIntegration;
-using ZALDETIA.SchedulerNET.UI;
-using ZALDETIA.SchedulerNET.WorkOrderView;
-using ZALDETIA.SchedulerNET.Module;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.View;
-using ZALDETIA.WorkHistory;
 using ZALDETIA.User;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised

@@ -7,13 +7,8 @@ using System.IO;
 using ZALDETIA.Errorhandler;
 
 using ZALDETIA.View;
-using BS = ZALDETIA.DocumentManager.BarcodeSpooler;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.DocumentManager;
-using ZALDETIA.Scheduler;
-using ZALDETIA.Scheduler.Configuration;
-using ZALDETIA.Scheduler.DataAccess;
 
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised

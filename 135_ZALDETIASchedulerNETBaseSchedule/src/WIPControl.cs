@@ -5,13 +5,11 @@ using System.Windows.Forms;
 
 using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.CommonLibrary.Security;
-using ZALDETIA.CommonLibrary.Filtering;
 using ZALDETIA.CommonLibrary;
 
 using ZALDETIA.View;
 using ZALDETIA.Reporting;
 
-using ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.Columns;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {

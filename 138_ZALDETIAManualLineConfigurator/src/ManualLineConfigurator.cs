@@ -1621,7 +1621,7 @@ namespace ZALDETIA.ManualLineConfigurator
                 // Without an override the configuration is read from the folder of this assembly,
                 // which is its location with the file name removed.
                 sConfigDirectory = typeof(ManualLineConfigurator).Assembly.Location;
-                sConfigDirectory = sConfigDirectory.Substring(0, sConfigDirectory.LastIndexOf("\\"));
+                sConfigDirectory = Path.GetDirectoryName(sConfigDirectory);
             }
 
             oConfigDir = new DirectoryInfo(sConfigDirectory);
@@ -1819,7 +1819,7 @@ namespace ZALDETIA.ManualLineConfigurator
         private void FindTerminalServicesDatabaseDirectory()
         {
             string sPathsFile = typeof(ManualLineConfigurator).Assembly.Location;
-            sPathsFile = sPathsFile.Substring(0, sPathsFile.LastIndexOf("\\"));
+            sPathsFile = Path.GetDirectoryName(sPathsFile);
             sPathsFile += "\\TerminalServerPaths.xml";
 
             // When the file is absent, the directory from configuration or the USERPROFILE default
@@ -1926,7 +1926,14 @@ namespace ZALDETIA.ManualLineConfigurator
             {
                 // Every top-level window of the calling thread is enumerated, so this must run on
                 // the UI thread that created the forms.
-                UnsafeNativeMethods.EnumThreadWindows(SafeNativeMethods.GetCurrentThreadId(), new NativeMethods.EnumThreadWindowsCallback(Callback), NativeMethods.NullHandleRef);
+                try
+                {
+                    UnsafeNativeMethods.EnumThreadWindows(SafeNativeMethods.GetCurrentThreadId(), new NativeMethods.EnumThreadWindowsCallback(Callback), NativeMethods.NullHandleRef);
+                }
+                // Windows' calls are missing under Mono: there are no native windows of the thread to go through.
+                catch (Exception ex) when (ex is DllNotFoundException || ex is EntryPointNotFoundException)
+                {
+                }
             }
 
             private static bool Callback(IntPtr hWnd, IntPtr lparam)

@@ -7,7 +7,6 @@ using ZALDETIA.BOMGenerator.Logic.Other;
 using ZALDETIA.BOMGenerator.Logic.DataObjects.VirtualFunctionObjects;
 using ZALDETIA.BOMGenerator.Logic.DataObjects.StoredProcedureObjects;
 using ZALDETIA.BOMGenerator.Logic.DataObjects.ValueObjects;
-using ZALDETIA.BOMGenerator.Logic.DataSetObjects;
 
 #endregion
 

@@ -18,7 +18,6 @@ using ZALDETIA.BOMGenerator.Logic.DataObjects.LogicObjects;
 using ZALDETIA.BOMGenerator.Logic.DataObjects.FilterObjects;
 using ZALDETIA.BOMGenerator.Logic.DataObjects.VirtualFunctionObjects;
 using ZALDETIA.BOMGenerator.Logic.BaseObjects;
-using ZALDETIA.BOMGenerator.Logic.DataObjects.Configuration;
 
 namespace ZALDETIA.BOMGenerator.Logic
 {

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Data;
 using ZALDETIA.BOMGenerator.Logic.BaseObjects;
 using ZALDETIA.BOMGenerator.Logic.Other;
-using ZALDETIA.Common.Logic;
 using ZALDETIA.BOMGenerator.Logic.DataObjects.ValueObjects;
 using ZALDETIA.BOMGenerator.Logic.DataObjects;
 using ZALDETIA.BOMGenerator.Logic.DataObjects.VirtualFunctionObjects;

@@ -5,13 +5,7 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Windows.Forms;
 
-using ZALDETIA.LanguageGenerator;
-using ZALDETIA.NumericModification;
-using ZALDETIA.Security.Configuration;
-using ZALDETIA.BaseObjects.Units;
 using Microsoft.Win32;
-using ZALDETIA.BOMGenerator.Logic.Factories;
-using ZALDETIA.PKData.DataAccess;
 using ZALDETIA.BOMGenerator.Logic.DataObjects;
 using ZALDETIA.BOMGenerator.Logic.BaseObjects;
 using ZALDETIA.BOMGenerator.Logic.DataObjects.ValueObjects;

@@ -3,21 +3,9 @@ using System.Data;
 using System.Collections.Generic;
 using ZALDETIA.BOMGenerator.Logic;
 using ZALDETIA.BOMGenerator.Logic.BaseObjects;
-using ZALDETIA.BOMGenerator.Logic.SimpleLogic;
-using PKSLParseTree = WeltaRiaEditor.PKScriptGenerator.ParseTree;
 using ZALDETIA.BOMGenerator.Logic.DataObjects;
 using ZALDETIA.BOMGenerator.Logic.DataObjects.ValueObjects;
-using ZALDETIA.BOMGenerator.Logic.ValueLogic;
-using ZALDETIA.BOMGenerator.Logic.ValueLogic.Conditional.SimpleCondition;
 using SysWinForms = System.Windows.Forms;
-using SimpleRule = ZALDETIA.BOMGenerator.Logic.SimpleLogic.SimpleRule;
-using StringFunctions = ZALDETIA.BOMGenerator.Logic.StringFunctions;
-using ProgressThread = ZALDETIA.BOMGenerator.Logic.ProgressThread;
-using Execute = ZALDETIA.BOMGenerator.Logic.SimpleLogic.Execute;
-using Executor = ZALDETIA.BOMGenerator.Logic.SimpleLogic.Executor;
-using VisitorFindActivity = ZALDETIA.BOMGenerator.Logic.StandardParseTreeVisitors.VisitorFindActivity;
-using VisitorFindValueRule = ZALDETIA.BOMGenerator.Logic.StandardParseTreeVisitors.VisitorFindValueRule;
-using VisitorFindVariable = ZALDETIA.BOMGenerator.Logic.StandardParseTreeVisitors.VisitorFindVariable;
 using WeltaRiaEditor.PKScriptGenerator;
 
 namespace ZALDETIA.BOMGenerator.Logic

@@ -2,7 +2,6 @@ using System;
 using System.Data;
 using System.Text;
 using System.Windows.Forms;
-using ZALDETIA.DataServices;
 using WeltaRia;
 using WeltaRiaEditor.PKScriptGenerator;
 

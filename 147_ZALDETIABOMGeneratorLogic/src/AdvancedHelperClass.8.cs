@@ -173,7 +173,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             {
                 productConfigurationID = Convert.ToInt32(Rule.ProductConfiguration).ToString();
             }
-            if (Rule.SubUnitType != UnitTypes.NotApplicable)
+            if (Rule.SubUnitType != SubUnitTypes.NotApplicable)
             {
                 subUnitTypeID = Convert.ToInt32(Rule.SubUnitType).ToString();
             }

@@ -5,11 +5,6 @@ using System.Data;
 using System.Data.SqlClient;
 
 using WeltaRiaEditor.PKScriptGenerator;
-using PKSCRIPTGENERLib;
-using HelperRoutines;
-using HelperRoutines.Data_Routines;
-using HelperRoutines.Object_Routines;
-using HelperRoutines.XML_Routines;
 
 using ZALDETIA.BOMGenerator.Logic.BaseObjects;
 

@@ -1,9 +1,10 @@
 using System;
 using System.Collections.Generic;
-using CommonLibrary;
 
 namespace TrackPointMaintenance
 {
+    public delegate void AddItemLocationsHandler(object sender, AddItemLocationsEventArgs e);
+
     /// <summary>
     /// Carries the list of branch IDs chosen for new item locations to the event handler.
     /// </summary>

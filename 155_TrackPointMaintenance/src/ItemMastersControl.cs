@@ -9,7 +9,6 @@ using ZALDETIA.Errorhandler;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.InventoryManager;
 using TrackPointMaintenance.Properties;
-using ZALDETIA.Scheduler.Configuration;
 
 namespace TrackPointMaintenance
 {
@@ -178,7 +177,7 @@ namespace TrackPointMaintenance
                                 else
                                 {
                                     //If KanBan is selected then require kanban source branch for kanBanInventoryRequestMethod
-                                    if ((dr["InventoryRequestMethod"] != null && dr["InventoryRequestMethod"] != DBNull.Value && (InventoryRequestMethods)dr["InventoryRequestMethod"] == InventoryRequestMethods.kanBanInventoryRequestMethod)
+                                    if ((dr["InventoryRequestMethod"] != null && dr["InventoryRequestMethod"] != DBNull.Value && (InventoryRequestMethods)dr["InventoryRequestMethod"] == InventoryRequestMethods.KanBan)
                                         && (dr["RequestSourceBranchID"] == null || dr["RequestSourceBranchID"] == DBNull.Value || (int)dr["RequestSourceBranchID"] == 0))
                                         bApplyResult = true;
                                     else

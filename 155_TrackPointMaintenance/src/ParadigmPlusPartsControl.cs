@@ -127,7 +127,7 @@ namespace TrackPointMaintenance
             }
 
             //check that the cut length unit of measure is not null for the pricing source of UOM
-            if (bPartIsValid && Part["PricingUnitOfMeasureSource"] != null && Part["PricingUnitOfMeasureSource"] != System.DBNull.Value && (PartUnitOfMeasureSource)Part["PricingUnitOfMeasureSource"] == PartUnitOfMeasureSource.CutLengthUnitOfMeasure)
+            if (bPartIsValid && Part["PricingUnitOfMeasureSource"] != null && Part["PricingUnitOfMeasureSource"] != System.DBNull.Value && (PartUnitOfMeasureSource)Part["PricingUnitOfMeasureSource"] == PartUnitOfMeasureSource.CutLength)
             {
                 // When pricing is per cut length, the cut length unit must be set; a value of only
                 // spaces counts as missing.
@@ -211,7 +211,7 @@ namespace TrackPointMaintenance
             {
                 //check if pricing uom souce is valid
                 if (dgvParadigmPlusParts.Rows[RowIndex].Cells[ColumnIndex].Value != null && dgvParadigmPlusParts.Rows[RowIndex].Cells[ColumnIndex].Value != System.DBNull.Value
-                    && (PartUnitOfMeasureSource)dgvParadigmPlusParts.Rows[RowIndex].Cells[ColumnIndex].Value == PartUnitOfMeasureSource.CutLengthUnitOfMeasure)
+                    && (PartUnitOfMeasureSource)dgvParadigmPlusParts.Rows[RowIndex].Cells[ColumnIndex].Value == PartUnitOfMeasureSource.CutLength)
                 {
                     object oCutLengthUOM = dgvParadigmPlusParts.Rows[RowIndex].Cells[chCutLengthUOM.Index].Value;
 
@@ -397,8 +397,8 @@ namespace TrackPointMaintenance
 
             // UnitOfMeasureSource
             Dictionary<Byte, String> UOMSource = new Dictionary<Byte, String>();
-            UOMSource.Add((byte)PartUnitOfMeasureSource.ResellUnitOfMeasure, SharedConstants.PART_UNITOFMEASURE_SOURCE_RESELL);
-            UOMSource.Add((byte)PartUnitOfMeasureSource.CutLengthUnitOfMeasure, SharedConstants.PART_UNITOFMEASURE_SOURCE_CUT_LENGTH);
+            UOMSource.Add((byte)PartUnitOfMeasureSource.Resell, SharedConstants.PART_UNITOFMEASURE_SOURCE_RESELL);
+            UOMSource.Add((byte)PartUnitOfMeasureSource.CutLength, SharedConstants.PART_UNITOFMEASURE_SOURCE_CUT_LENGTH);
             // The pricing source values are bytes, matching the byte cast in
             // CheckAllowCutLengthFlag, so the combobox can find the key when the cell is reset.
             chPricingUOMSource.DataSource = new BindingSource(UOMSource, null);
@@ -424,7 +424,7 @@ namespace TrackPointMaintenance
                 // Turning cut length off resets pricing to the resell unit, since a cut-length
                 // price with no cut length unit fails IsPartValid and the cell check on the Price
                 // Per column.
-                dgvParadigmPlusParts.Rows[RowIndex].Cells[chPricingUOMSource.Index].Value = (byte)PartUnitOfMeasureSource.ResellUnitOfMeasure;
+                dgvParadigmPlusParts.Rows[RowIndex].Cells[chPricingUOMSource.Index].Value = (byte)PartUnitOfMeasureSource.Resell;
             }
 
             //set cell read only or not
@@ -560,7 +560,7 @@ namespace TrackPointMaintenance
             // New parts start priced per resell unit, which matches CheckAllowCutLengthFlag: cut
             // length is off by default, so the pricing source must not point at a cut length unit
             // that is empty.
-            e.Row[chPricingUOMSource.DataPropertyName] = PartUnitOfMeasureSource.ResellUnitOfMeasure;
+            e.Row[chPricingUOMSource.DataPropertyName] = PartUnitOfMeasureSource.Resell;
             e.Row[chObsoleteDate.DataPropertyName] = System.DBNull.Value;
             e.Row[chAvailableDate.DataPropertyName] = System.DBNull.Value;
             e.Row[chEndMfgDate.DataPropertyName] = System.DBNull.Value;

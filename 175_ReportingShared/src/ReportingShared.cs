@@ -8,6 +8,7 @@ using System.Reflection;
 using DataDynamics.ActiveReports;
 using DataDynamics.ActiveReports.Viewer;
 using DataDynamics.ActiveReports.DataSources;
+using ActiveReport = DataDynamics.ActiveReports.ActiveReport;
 
 using ZALDETIA.Errorhandler;
 using ZALDETIA.CommonLibrary;

@@ -34,7 +34,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                     }
                 }
             }
-            else if (Type == SimpleRuleTypes.SetParameterValueDrawingRule)
+            else if (Type == SimpleRuleTypes.SetDrawingParameterValue)
             {
                 // Drawing-parameter rules are looked up within the given parametric ID.
                 // ConnectionString is not used by this method.
@@ -76,7 +76,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                     rules.Add(rule);
                 }
             }
-            else if (Type == SimpleRuleTypes.SetParameterValueDrawingRule)
+            else if (Type == SimpleRuleTypes.SetDrawingParameterValue)
             {
                 // Passing -1 here requests drawing-parameter rules without naming one parametric
                 // ID, unlike the single-rule lookup.
@@ -213,7 +213,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                 // the first row with any other action ends the chain.
                 while (__Reader.Read())
                 {
-                    if (Convert.ToInt32(__Reader["Action"]) != (int)RuleActions.SecondaryBOMRule)
+                    if (Convert.ToInt32(__Reader["Action"]) != (int)SRActions.And)
                         break;
                     
                     if (__AndedRules == null)

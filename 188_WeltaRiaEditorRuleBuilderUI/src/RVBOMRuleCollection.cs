@@ -426,14 +426,14 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                     // rule takes the group. An OR takes the pending ANDs; a plain rule takes the
                     // pending ANDs and ORs. Trailing AND or OR rows with no plain rule after them
                     // are dropped.
-                    if (rule.Action == SRActions.Bom_and)
+                    if (rule.Action == SRActions.And)
                     {
                         if (myAndedRules == null)
                             myAndedRules = new List<ARuleNode>();
 
                         myAndedRules.Add(rule);
                     }
-                    else if (rule.Action == SRActions.Bom_Or)
+                    else if (rule.Action == SRActions.Or)
                     {
                         if (myOrRules == null)
                             myOrRules = new List<ARuleNode>();

@@ -6,7 +6,6 @@ using System.Windows.Input;
 using System.Collections;
 using System.Collections.ObjectModel;
 
-using WeltaRiaEditor.RuleBuilder.Core;
 using WeltaRiaEditor.PKScriptGenerator;
 
 namespace WeltaRiaEditor.RuleBuilder.UI
@@ -552,7 +551,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                     // row takes the pending AND list. The next ordinary rule takes the pending AND
                     // and OR lists. Only ordinary rules go into Rules, and AND or OR rows left
                     // after the last ordinary rule are dropped.
-                    if (r.Action == SRActions.ANDRules)
+                    if (r.Action == SRActions.And)
                     {
                         if (lAndedRules == null)
                         {
@@ -560,7 +559,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                         }
                         lAndedRules.Add(r);
                     }
-                    else if (r.Action == SRActions.ORRules)
+                    else if (r.Action == SRActions.Or)
                     {
                         if (lDupeRules == null)
                         {

@@ -10,8 +10,6 @@ using System.Windows.Input;
 using System.Windows.Media;
 using WeltaRiaEditor.PKScriptGenerator;
 using WeltaRiaEditor.RuleBuilder.UI.Forms;
-using WeltaRiaEditor.RuleBuilder.Utilities;
-using WeltaRiaEditor.RuleBuilderCore;
 using WeltaRiaEditor.TemplatesLogicCore;
 using TenTec.Windows.iGridLib;
 using WPFDialogs;

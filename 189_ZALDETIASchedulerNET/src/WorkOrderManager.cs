@@ -6,7 +6,6 @@ using System.Collections;
 using System.Data.SqlClient;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary.Scheduling;
-using ZALDETIA.Scheduler.UI.FormWorkOrder;
 using WeltaRia.WebCommon;
 using System.Runtime.InteropServices;
 using System.Data.SqlClient;

@@ -10,6 +10,11 @@ namespace WeltaRia.LineItemOptions
 {
 public class LineItemOptionsConfig
 {
+	/// <summary>
+	/// How the unit drawings are exported (ExportLineItemImagesMethod): not at all, as files, or into the database.
+	/// </summary>
+	public enum ExportLineItemImagesMethodType { None = 0, Filesystem = 1, Database = 2 }
+
 	#region Member Variables
 
 	private const int LIM_SEARCH_LIMIT = 500;

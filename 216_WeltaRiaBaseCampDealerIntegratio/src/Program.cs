@@ -1,4 +1,4 @@
-using ZALDETIA.CommonLibrary.Credentials;
+using ZALDETIA.AutoloaderLib.Credentials;
 using System;
 using System.IO;
 using System.Reflection;

@@ -5,7 +5,6 @@ using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.DealerIntegration.Framework;
-using ZALDETIA.LineItemOptions;
 using WeltaRia.LineItemOptions;
 using WeltaRia.WebCommon;
 using ZALDETIA.RemoteDataAccess;
@@ -19,6 +18,8 @@ using System.Data.SqlClient;
 using System.IO;
 using System.Xml;
 using FENMERO.UnitConfigurationDataAccess;
+using LocalUnitConfigurationDataAccess = FENMERO.UnitConfigurationDataAccess.LocalUnitConfigurationDataAccess;
+using RemoteDataAccess = ZALDETIA.RemoteDataAccess;
 
 namespace WeltaRia.BaseCampDealerIntegration
 {
@@ -171,7 +172,7 @@ namespace WeltaRia.BaseCampDealerIntegration
             if (forOnDemand && !user.Manufacturer && quote.PIT.gUserID != userId)
             {
                 Guid clientId = quote.ClientID;
-                if (dataAccess.GetClientsForUser(userId, false, false, ref clientList) != ReturnCodes.Success)
+                if (dataAccess.GetClientsForUser(userId, false, false, out clientList) != ReturnCodes.Success)
                 {
                     returnCodeOut = StandardQuoteGenerationReturnCode.UnableToGetClients;
                     goto Finish;
@@ -211,7 +212,7 @@ namespace WeltaRia.BaseCampDealerIntegration
             BaseCampDealerIntegrationStrayInfoInput strayInfoInput = new BaseCampDealerIntegrationStrayInfoInput();
             strayInfoInput.QuoteID = quoteId;
 
-            if (dataAccess.GetBaseCampDealerIntegrationStrayInfo(strayInfoInput, ref strayInfo) != ReturnCodes.Success)
+            if (dataAccess.GetBaseCampDealerIntegrationStrayInfo(strayInfoInput, out strayInfo) != ReturnCodes.Success)
             {
                 returnCodeOut = StandardQuoteGenerationReturnCode.UnableToRetrieveStrayInfo;
                 goto Finish;
@@ -332,8 +333,8 @@ namespace WeltaRia.BaseCampDealerIntegration
                     limOut.UnitConfigurationNative = lim.UnitConfigurationNative;
                 }
 
-                QuotePricingTotals.CalculateTotalPricesForLIM(lim, ref totalListPrice, ref totalExtendedCustomerPrice, ref totalExtendedTwoStepPrice, ref totalExtendedDealerPrice,
-                    ref totalDealerPrice, ref totalManufacturerPrice, ref totalCustomerPrice, ref totalTwoStepPrice, ref isDirty,
+                QuotePricingTotals.CalculateTotalPricesForLIM(lim, out totalListPrice, out totalExtendedCustomerPrice, out totalExtendedTwoStepPrice, out totalExtendedDealerPrice,
+                    out totalDealerPrice, out totalManufacturerPrice, out totalCustomerPrice, out totalTwoStepPrice, out isDirty,
                     appConfig.SpecialOrderBeforePricingSetDisplayTBD);
 
                 bool hasTwoStepSecurity = false;

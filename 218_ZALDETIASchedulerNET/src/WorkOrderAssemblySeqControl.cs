@@ -2,16 +2,9 @@ using System;
 using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
-using Scheduler.DataAccess;
-using Scheduler.WorkOrderEditDataAccess;
-using Scheduler.DataAccess.DataAccessObjects;
-using Scheduler.ClassLibrary;
-using Scheduler.SchedulerConfiguration;
-using Scheduler.ApplicationObjects;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.SchedulerNET.Setup;
 namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
@@ -659,27 +652,27 @@ namespace ZALDETIA.SchedulerNET
 					LoadAssemblySeq(oSeq.AssemblyID.ToString());
 					
 				}
-				catch (Scheduler.ClassLibrary.ViewNotReadyException ex)
+				catch (ViewNotReadyException ex)
 				{
 					ExceptionHandler.ShowException(ex);
 					return;
 				}
-				catch (Scheduler.ClassLibrary.UserNotPermittedException ex)
+				catch (UserNotPermittedException ex)
 				{
 					ExceptionHandler.ShowException(ex);
 					return;
 				}
-				catch (Scheduler.ClassLibrary.LockViolationException ex)
+				catch (LockViolationException ex)
 				{
 					ExceptionHandler.ShowException(ex);
 					return;
 				}
-				catch (Scheduler.ClassLibrary.NetworkException ex)
+				catch (NetworkException ex)
 				{
 					ExceptionHandler.ShowException(ex);
 					return;
 				}
-				catch (Scheduler.ClassLibrary.GeneralException ex)
+				catch (GeneralException ex)
 				{
 					ExceptionHandler.ShowException(ex);
 					return;

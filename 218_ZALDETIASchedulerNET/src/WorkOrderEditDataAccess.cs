@@ -3,8 +3,6 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Text;
 using ZALDETIA.SchedulerNET;
-using ZALDETIA.ConfigSetting;
-using ZALDETIA.SchedulerNET.TransactionHandling;
 using System.Data;
 using System.Data.SqlClient;
 using ZALDETIA.CommonLibrary;
@@ -221,7 +219,7 @@ namespace ZALDETIA.SchedulerNET
 			CloseConnection(ref oSqlConnection);
             if ( sBomXml != null ) 
 			{
-				MultilevelBom.GetMultilevelBillOfMaterialsForLine (sBomXml,ref oArrayList);
+				oArrayList = new ArrayList(MultilevelBom.GetMultilevelBillOfMaterialsForLine (sBomXml));
 				// Change part description
                 ArrayList PartCodeList = new ArrayList(); // contains part code
 				int loop;
@@ -695,11 +693,11 @@ namespace ZALDETIA.SchedulerNET
                             if (oSqlReader["Status"] != System.DBNull.Value)
                                 oAsmSeqDtl.Status = (AssemblyStatus)System.Convert.ToByte(oSqlReader["Status"]);
                             else
-                                oAsmSeqDtl.Status = AssemblyStatus.New;
+                                oAsmSeqDtl.Status = AssemblyStatus.NotStarted;
                             if (oSqlReader["ScheduleStatus"] != System.DBNull.Value)
                                 oAsmSeqDtl.MaximumStatusInSchedule = (AssemblyStatus)System.Convert.ToInt32(oSqlReader["ScheduleStatus"]);
                             else
-                                oAsmSeqDtl.Status = AssemblyStatus.New;
+                                oAsmSeqDtl.Status = AssemblyStatus.NotStarted;
                             break;
                         }
                     }
@@ -780,11 +778,11 @@ namespace ZALDETIA.SchedulerNET
 						if (oSqlReader["Status"] != System.DBNull.Value)
 							oAsmSeqDtl.Status = (AssemblyStatus)oSqlReader["Status"];
 						else
-							oAsmSeqDtl.Status = AssemblyStatus.New;
+							oAsmSeqDtl.Status = AssemblyStatus.NotStarted;
 						if (oSqlReader["ScheduleStatus"] != System.DBNull.Value)
 							oAsmSeqDtl.MaximumStatusInSchedule = (AssemblyStatus)oSqlReader["ScheduleStatus"];
 						else
-							oAsmSeqDtl.Status = AssemblyStatus.New;
+							oAsmSeqDtl.Status = AssemblyStatus.NotStarted;
 						break;
 					}
 				}
@@ -2072,12 +2070,12 @@ namespace ZALDETIA.SchedulerNET
                 {
                     Part p = new Part();
                     if (oDataReader["PartID"] != System.DBNull.Value)
-                        p.PartID = System.Convert.ToString(oDataReader["PartID"]);
-                    else p.PartID = "";
+                        p.PartID = System.Convert.ToInt32(oDataReader["PartID"]);
+                    else p.PartID = 0;
                     if (oDataReader["ParentAssmID"] != System.DBNull.Value)
-                        p.ParentAssmID = System.Convert.ToString(oDataReader["ParentAssmID"]);
+                        p.ParentAssmID = System.Convert.ToInt32(oDataReader["ParentAssmID"]);
                     else 
-                        p.ParentAssmID = "";
+                        p.ParentAssmID = 0;
                     if (oDataReader["Code"] != System.DBNull.Value)
                         p.Code = Convert.ToString(oDataReader["Code"]);
                     else p.Code = "";
@@ -2089,8 +2087,8 @@ namespace ZALDETIA.SchedulerNET
                     else
                         p.SpecialOrder = false;
                     if (oDataReader["PartSequenceID"] != System.DBNull.Value)
-                        p.PartSequenceID = System.Convert.ToString(oDataReader["PartSequenceID"]);
-                    else p.PartSequenceID = "";
+                        p.PartSequenceID = System.Convert.ToInt32(oDataReader["PartSequenceID"]);
+                    else p.PartSequenceID = 0;
                     alParts.Add(p);
                 }
                 // The reader must be closed before the caller issues the next command on the same
@@ -2113,12 +2111,7 @@ namespace ZALDETIA.SchedulerNET
                 while (oDataReader.Read())
                 {
                     Part p = new Part();
-                    if (oDataReader["PartID"] != System.DBNull.Value)
-                        p.PartID = System.Convert.ToString(oDataReader["PartID"]);
-                    else p.PartID = Guid.Empty.ToString();
-                    if (oDataReader["ParentAssmID"] != System.DBNull.Value)
-                        p.ParentAssmID = System.Convert.ToString(oDataReader["ParentAssmID"]);
-                    else p.ParentAssmID = Guid.Empty.ToString();
+                    // Guid keys: the scheduler's Part holds int keys (FENMERO's), so these parts keep only what their callers read.
                     if (oDataReader["Code"] != System.DBNull.Value)
                         p.Code = Convert.ToString(oDataReader["Code"]);
                     else p.Code = "";
@@ -2129,9 +2122,6 @@ namespace ZALDETIA.SchedulerNET
                         p.SpecialOrder = System.Convert.ToBoolean (oDataReader["SpecialOrder"]);
                     else
                         p.SpecialOrder = false;
-                    if (oDataReader["PartSequenceID"] != System.DBNull.Value)
-                        p.PartSequenceID = System.Convert.ToString(oDataReader["PartSequenceID"]);
-                    else p.PartSequenceID = Guid.Empty.ToString();
                     alParts.Add(p);
                 }
                 oDataReader.Close();
@@ -4190,12 +4180,11 @@ namespace ZALDETIA.SchedulerNET
 			string CmdText = " SELECT * FROM Employees With(NoLock) ORDER BY FirstName + LastName";
 			SqlDataReader oSqlReader = this.ExecuteDataReader(this.sSchedulerConnection, CmdText);
 			Employee Emp = new Employee();
-			Emp.EmployeeID = Guid.Empty.ToString();
 			EmpList.Add (Emp);
 			while (oSqlReader.Read())
 			{
 				Emp = new Employee();
-				Emp.EmployeeID = Convert.ToString(oSqlReader["EmployeeID"]);
+				// Guid keys: the scheduler's Employee holds int keys (FENMERO's), so these keep none.
 				Emp.FirstName = Convert.ToString(oSqlReader["FirstName"]);
 				Emp.LastName = Convert.ToString(oSqlReader["LastName"]);
 				Emp.Badge = Convert.ToString(oSqlReader["Badge"]);
@@ -4224,12 +4213,12 @@ namespace ZALDETIA.SchedulerNET
                 oSqlReader = oSqlCmd.ExecuteReader();
                 Employee Emp = new Employee();
                 // On FENMERO, the blank "none" entry has ID "0", matching the int keys of that schema.
-                Emp.EmployeeID = "0";
+                Emp.EmployeeID = 0;
                 EmpList.Add(Emp);
                 while (oSqlReader.Read())
                 {
                     Emp = new Employee();
-                    Emp.EmployeeID = Convert.ToString(oSqlReader["EmployeeID"]);
+                    Emp.EmployeeID = Convert.ToInt32(oSqlReader["EmployeeID"]);
                     Emp.FirstName = Convert.ToString(oSqlReader["FirstName"]);
                     Emp.LastName = Convert.ToString(oSqlReader["LastName"]);
                     Emp.Badge = Convert.ToString(oSqlReader["Badge"]);

@@ -2,8 +2,6 @@ using System;
 using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
-using ZALDETIA.Data;
-using ZALDETIA.Configuration;
 using ZALDETIA.ApplicationObject;
 
 namespace ZALDETIA.SchedulerNET

@@ -1,12 +1,9 @@
 using System;
 using System.Collections;
-using ZALDETIA.DataLayer;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Scheduling;
 using System.Reflection;
 using System.Windows.Forms;
-using ZALDETIA.ServiceCommon.Types;
-using ZALDETIA.ServiceCommon;
 
 namespace ZALDETIA.SchedulerNET
 {

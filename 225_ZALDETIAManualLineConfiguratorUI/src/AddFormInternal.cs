@@ -5,7 +5,6 @@ using System.Drawing;
 using ZALDETIA.CommonLibrary;
 using Quotation = ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.ApplicationConfiguration;
-using ZALDETIA.ManualLineConfigurator.DataAccess;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.User;
 

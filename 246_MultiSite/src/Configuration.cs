@@ -486,7 +486,7 @@ namespace MultiSite
 
             LoadConfigs();
 
-            m_oConfig = new Configuration();
+            m_oConfig = new Configuration(InstallPath);
 
             InitRemoting();
         }

@@ -6,8 +6,6 @@ namespace ZALDETIA.SchedulerNET.Modeling
 	using System.ComponentModel;
 	using System.Windows.Forms;
 	using ZALDETIA.CommonLibrary.Scheduling;
-	using ZALDETIA.WinControls.Component;
-	using ZALDETIA.WinControls;
 	using ZALDETIA.View;
 
 	using ZALDETIA.SchedulerNET;

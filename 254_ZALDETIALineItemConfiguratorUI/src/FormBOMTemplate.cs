@@ -8,7 +8,6 @@ using System.Collections.Generic;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonUI.Application;
 using ZALDETIA.InventoryManager;
 using ZALDETIA.InventoryManager.CommonLibrary;
 using ZALDETIA.LineItemConfigurator.UI.resources;

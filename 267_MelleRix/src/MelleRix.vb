@@ -1,4 +1,4 @@
-Imports ZALDETIA.SchedulerNET.IInvoiceSending
+Imports ZALDETIA.SchedulerNET
 Imports System.Data.SqlClient
 Imports System.Net.Mail
 Imports System.Globalization.CultureInfo

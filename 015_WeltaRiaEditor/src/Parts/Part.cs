@@ -59,7 +59,7 @@ namespace WeltaRiaEditor.Parts
         public string Bubble;
         public string BubbleItems;
         public string DiscountName;
-        public ZALDETIA.CommonLibrary.PartUnitOfMeasureSource PricingUnitOfMeasureSource = ZALDETIA.CommonLibrary.PartUnitOfMeasureSource.Nothing;
+        public ZALDETIA.CommonLibrary.PartUnitOfMeasureSource PricingUnitOfMeasureSource = ZALDETIA.CommonLibrary.PartUnitOfMeasureSource.None;
         public string CutLengthUnitOfMeasure;
         public Nullable<Single> StockLength;
 
@@ -162,7 +162,7 @@ namespace WeltaRiaEditor.Parts
                 ErrorMessage = ErrorMessage + (" Discount name must be 50 characters or less.");
 
             // A cut-length pricing source needs its own unit of measure.
-            if (PricingUnitOfMeasureSource == CommonLibrary.PartUnitOfMeasureSource.Part_CutLength && String.IsNullOrEmpty(CutLengthUnitOfMeasure))
+            if (PricingUnitOfMeasureSource == ZALDETIA.CommonLibrary.PartUnitOfMeasureSource.CutLength && String.IsNullOrEmpty(CutLengthUnitOfMeasure))
                 ErrorMessage = ErrorMessage + (" Cut length unit of measure must be specified.");
 
             if (NodeString != null && NodeString.Length != 0)
@@ -255,7 +255,7 @@ namespace WeltaRiaEditor.Parts
             // PartUnitOfMeasureSource values are expected to fit in a byte; the field keeps its
             // Nothing default when the node is absent or the value is not defined.
             if (ParseEnum(ref _temp, this.PricingUnitOfMeasureSource.GetType(), row.SelectSingleNode("PRICINGUNITOFMEASURESOURCE"), "PricingUnitOfMeasureSource", ref ErrorMessage, false))
-                this.PricingUnitOfMeasureSource = (CommonLibrary.PartUnitOfMeasureSource)(byte)_temp;
+                this.PricingUnitOfMeasureSource = (ZALDETIA.CommonLibrary.PartUnitOfMeasureSource)(byte)_temp;
 
             ParseString(ref discountCodeName, row.SelectSingleNode("DISCOUNTCODENAME"), "DiscountCodeName", ref ErrorMessage, false);
             // An empty or missing DISCOUNTCODENAME keeps the current DiscountCodeName, which the
@@ -1025,7 +1025,7 @@ namespace WeltaRiaEditor.Parts
 
                         Val = Reader["PricingUnitOfMeasureSource"];
                         if (Val != DBNull.Value)
-                            PricingUnitOfMeasureSource = (CommonLibrary.PartUnitOfMeasureSource)Convert.ToByte(Val);
+                            PricingUnitOfMeasureSource = (ZALDETIA.CommonLibrary.PartUnitOfMeasureSource)Convert.ToByte(Val);
 
                         Val = Reader["StockLength"];
                         // Convert handles whichever numeric type the column uses.

@@ -615,14 +615,14 @@ namespace WeltaRiaEditor.Parts
         private void PopulateListPriceUnits()
         {
             Dictionary<byte, string> dataSource = new Dictionary<byte, string>();
-            dataSource.Add( (byte)PartUnitOfMeasureSource.ResellUoM, "Resell Unit" );
-            dataSource.Add( (byte)PartUnitOfMeasureSource.CutLengthUoM, "Cut Length Unit" );
+            dataSource.Add( (byte)PartUnitOfMeasureSource.Resell, "Resell Unit" );
+            dataSource.Add( (byte)PartUnitOfMeasureSource.CutLength, "Cut Length Unit" );
             // The BindingSource lists the dictionary's key/value pairs, which is why Value is
             // displayed and Key is the bound value.
             cboListPriceUnits.DataSource = new BindingSource( dataSource, null );
             cboListPriceUnits.DisplayMember = "Value";
             cboListPriceUnits.ValueMember = "Key";
-            cboListPriceUnits.SelectedValue = (byte)PartUnitOfMeasureSource.ResellUoM;
+            cboListPriceUnits.SelectedValue = (byte)PartUnitOfMeasureSource.Resell;
             // Applies the enabled state for the initial unchecked cut-length box.
             CheckAllowCutLengthFlag();
         }
@@ -637,7 +637,7 @@ namespace WeltaRiaEditor.Parts
             if( !chkCutLength.Checked )
             {
                 txtCutLengthUoM.Text = string.Empty;
-                cboListPriceUnits.SelectedValue = (byte)PartUnitOfMeasureSource.ResellUoM;
+                cboListPriceUnits.SelectedValue = (byte)PartUnitOfMeasureSource.Resell;
                 chkFractionalQty.Enabled = true;
             }
             else

@@ -45,7 +45,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                 // types copy nothing.
                 switch (((PKScriptGenerator.ADrawingRule)SourceRule ).DrawingRuleType )
                 {
-                    case PKScriptGenerator.DrawingRuleTypes.SetParametricVisibility :
+                    case PKScriptGenerator.DrawingRuleTypes.SetParametric :
                         if (SourceRule.OrRules != null)
                         {
                             foreach (PKScriptGenerator.SetParametricDrawingRule R in SourceRule.OrRules)

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Drawing.Printing;
 using System.Windows.Forms;
 
-using WeltaRiaEditor.CommonLibrary;
 using WeltaRiaEditor.TemplatesLogicCore;
 using WeltaRiaEditor.PKScriptGenerator;
 using WeltaRia;
@@ -30,7 +29,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 			{
 				switch (SourceRule.RuleType)
 				{
-					case WeltaRiaEditor.PKScriptGenerator.SimpleRuleTypes.TemplatesPricingRule:
+					case WeltaRiaEditor.PKScriptGenerator.SimpleRuleTypes.Pricing:
 						WeltaRiaEditor.PKScriptGenerator.PricingRule CurrentPricingRule = (WeltaRiaEditor.PKScriptGenerator.PricingRule)SourceRule;
 						
 						// A zero or negative modifier ID means no target modifier, and the pricing
@@ -202,46 +201,46 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 							}
 						}
 						break;
-					case WeltaRiaEditor.PKScriptGenerator.SimpleRuleTypes.SetParameterValueDrawingRule:
+					case WeltaRiaEditor.PKScriptGenerator.SimpleRuleTypes.SetDrawingParameterValue:
 						TargetDescription += "for the " + ((WeltaRiaEditor.PKScriptGenerator.SetParameterValueDrawingRule)SourceRule).Parameter.Name + " parameter";
 						break;
 					case WeltaRiaEditor.PKScriptGenerator.SimpleRuleTypes.ProductTypeDrawingRule:
 						break;
-					case WeltaRiaEditor.PKScriptGenerator.SimpleRuleTypes.SetParametricDrawingRule:
+					case WeltaRiaEditor.PKScriptGenerator.SimpleRuleTypes.SwitchDrawingParametric:
 						break;
 				}
 
 				switch (SourceRule.RuleType)
 				{
-					case WeltaRiaEditor.PKScriptGenerator.SimpleRuleTypes.TemplatesPricingRule:
+					case WeltaRiaEditor.PKScriptGenerator.SimpleRuleTypes.Pricing:
 						PricingRule CurrentPricingRule = (WeltaRiaEditor.PKScriptGenerator.PricingRule)SourceRule;
 						switch (CurrentPricingRule.Action)
 						{
-							case SRActions.SetValue:
+							case SRActions.Set:
 								ActionDescription += "set its value to";
 								break;
-							case SRActions.IncreaseValue:
+							case SRActions.PlusEquals:
 								ActionDescription += "increase its value by";
 								break;
-							case SRActions.DecreaseValue:
+							case SRActions.MinusEquals:
 								ActionDescription += "decrease its value by";
 								break;
-							case SRActions.MultiplyValue:
+							case SRActions.TimesEquals:
 								ActionDescription += "multiply its value by";
 								break;
-							case SRActions.DivideValue:
+							case SRActions.DivideEquals:
 								ActionDescription += "divide its value by";
 								break;
 							case SRActions.SetQuantity:
 								ActionDescription = "set its quantity to";
 								break;
-							case SRActions.IncreaseQuantity:
+							case SRActions.PlusQuantity:
 								ActionDescription = "increase its quantity by";
 								break;
-							case SRActions.DecreaseQuantity:
+							case SRActions.MinusQuantity:
 								ActionDescription = "decrease its quantity by";
 								break;
-							case SRActions.MultiplyQuantity:
+							case SRActions.TimesQuantity:
 								ActionDescription = "multiply its quantity by";
 								break;
 							case SRActions.DivideQuantity:
@@ -250,7 +249,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 							case SRActions.SetItemNumber:
 								ActionDescription = "set its item number to";
 								break;
-							case SRActions.RunCustomLogic:
+							case SRActions.RunCustAction:
 								ActionDescription = "run the custom logic found in the \"" + SourceRule.CustomActionFunction.Name + "\" function";
 								break;
 						}
@@ -258,7 +257,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 						// A value source exists if there is a multiplier, a referenced mod,
 						// lookup, variable, standard variable or custom function. The first source
 						// found in the order below is the one named.
-						if (CurrentPricingRule.MultiplierExists || CurrentPricingRule.ValuePriceModID > 0 || CurrentPricingRule.ValuePricingLookupID > 0 || CurrentPricingRule.ValuePricingVariableID > 0 || CurrentPricingRule.ValueStandardPricingVariable != PricingStandardVariables.NONE || (((PricingRule)SourceRule).CustomValueFunction != null && ((PricingRule)SourceRule).CustomValueFunction.ID >= 0))
+						if (CurrentPricingRule.MultiplierExists || CurrentPricingRule.ValuePriceModID > 0 || CurrentPricingRule.ValuePricingLookupID > 0 || CurrentPricingRule.ValuePricingVariableID > 0 || CurrentPricingRule.ValueStandardPricingVariable != PricingStandardVariables.NotSet || (((PricingRule)SourceRule).CustomValueFunction != null && ((PricingRule)SourceRule).CustomValueFunction.ID >= 0))
 						{
 							if (CurrentPricingRule.ValuePriceModID > 0)
 							{
@@ -272,7 +271,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 							{
 								ActionDescription += " the value of the \"" + CurrentPricingRule.ValuePricingVariable.Name + "\" custom variable";
 							}
-							else if (CurrentPricingRule.ValueStandardPricingVariable != PricingStandardVariables.NONE)
+							else if (CurrentPricingRule.ValueStandardPricingVariable != PricingStandardVariables.NotSet)
 							{
 								ActionDescription += " the value of the \"" + CurrentPricingRule.ValueStandardPricingVariable.ToString() + "\" variable";
 							}
@@ -297,7 +296,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 							ActionDescription += " " + CurrentPricingRule.Adder.ToString();
 						}
 						break;
-					case WeltaRiaEditor.PKScriptGenerator.SimpleRuleTypes.PricingBookRule:
+					case WeltaRiaEditor.PKScriptGenerator.SimpleRuleTypes.SwitchPriceBook:
 						string BookName = "";
 						// This lookup breaks on the first matching book ID, unlike the grille
 						// lookups.
@@ -331,19 +330,19 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 							case WeltaRiaEditor.PKScriptGenerator.SRActions.Hide:
 								ActionDescription += "hide the";
 								break;
-							case WeltaRiaEditor.PKScriptGenerator.SRActions.Unlock:
+							case WeltaRiaEditor.PKScriptGenerator.SRActions.Enable:
 								ActionDescription += "unlock the";
 								break;
-							case WeltaRiaEditor.PKScriptGenerator.SRActions.Lock:
+							case WeltaRiaEditor.PKScriptGenerator.SRActions.Disable:
 								ActionDescription += "lock the";
 								break;
-							case WeltaRiaEditor.PKScriptGenerator.SRActions.ShowAndUnlock:
+							case WeltaRiaEditor.PKScriptGenerator.SRActions.ShowAndEnable:
 								ActionDescription += "show and unlock the";
 								break;
-							case WeltaRiaEditor.PKScriptGenerator.SRActions.ShowAndLock:
+							case WeltaRiaEditor.PKScriptGenerator.SRActions.ShowAndDisable:
 								ActionDescription += "show and lock the";
 								break;
-							case WeltaRiaEditor.PKScriptGenerator.SRActions.RunCustomLogic:
+							case WeltaRiaEditor.PKScriptGenerator.SRActions.RunCustAction:
 								ActionDescription += "Run the custom logic found in the \"";
 								// A null custom action function is reported as *DELETED* rather
 								// than throwing.
@@ -368,19 +367,19 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 							case WeltaRiaEditor.PKScriptGenerator.SRActions.Hide:
 								ActionDescription += "hide";
 								break;
-							case WeltaRiaEditor.PKScriptGenerator.SRActions.Unlock:
+							case WeltaRiaEditor.PKScriptGenerator.SRActions.Enable:
 								ActionDescription += "unlock";
 								break;
-							case WeltaRiaEditor.PKScriptGenerator.SRActions.Lock:
+							case WeltaRiaEditor.PKScriptGenerator.SRActions.Disable:
 								ActionDescription += "lock";
 								break;
-							case WeltaRiaEditor.PKScriptGenerator.SRActions.ShowAndUnlock:
+							case WeltaRiaEditor.PKScriptGenerator.SRActions.ShowAndEnable:
 								ActionDescription += "show and unlock";
 								break;
-							case WeltaRiaEditor.PKScriptGenerator.SRActions.ShowAndLock:
+							case WeltaRiaEditor.PKScriptGenerator.SRActions.ShowAndDisable:
 								ActionDescription += "show and lock";
 								break;
-							case WeltaRiaEditor.PKScriptGenerator.SRActions.RunCustomLogic:
+							case WeltaRiaEditor.PKScriptGenerator.SRActions.RunCustAction:
 								ActionDescription += "Run the custom logic found in the \"";
 								if (SourceRule.CustomActionFunction == null)
 								{
@@ -397,7 +396,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 					case WeltaRiaEditor.PKScriptGenerator.SimpleRuleTypes.ProductTypeDrawingRule:
 						// The product type takes precedence. A shape is described only when no
 						// target product type is set.
-						if (SourceRule.TargetProductType != ProductTypes.NONE)
+						if (SourceRule.TargetProductType != ProductTypes.NotSpecified)
 						{
 							string TargetProductName = "";
 							// If the display list has no entry for the value, the enum name is
@@ -419,7 +418,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 								ActionDescription += "change the product type to " + SourceRule.TargetProductType.ToString();
 							}
 						}
-						else if (SourceRule.TargetShape != WindowTypes.None)
+						else if (SourceRule.TargetShape != WindowTypes.NotSet)
 						{
 							string TargetShapeName = "";
 							foreach (KeyValuePair<string, WindowTypes> ListEntry in GetShapes(true))
@@ -440,21 +439,21 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 							}
 						}
 						break;
-					case WeltaRiaEditor.PKScriptGenerator.SimpleRuleTypes.SetParametricDrawingRule:
+					case WeltaRiaEditor.PKScriptGenerator.SimpleRuleTypes.SwitchDrawingParametric:
 						WeltaRiaEditor.PKScriptGenerator.SetParametricDrawingRule SetParametricRule = (WeltaRiaEditor.PKScriptGenerator.SetParametricDrawingRule)SourceRule;
 						ActionDescription += "use the \"" + SetParametricRule.Parametric.Name + "\" drawing parametric";
 						break;
-					case WeltaRiaEditor.PKScriptGenerator.SimpleRuleTypes.SetParameterValueDrawingRule:
+					case WeltaRiaEditor.PKScriptGenerator.SimpleRuleTypes.SetDrawingParameterValue:
 						WeltaRiaEditor.PKScriptGenerator.SetParameterValueDrawingRule SetParameterValueRule = (WeltaRiaEditor.PKScriptGenerator.SetParameterValueDrawingRule)SourceRule;
 						switch (SetParameterValueRule.Action)
 						{
-							case WeltaRiaEditor.PKScriptGenerator.SRActions.SetValue:
+							case WeltaRiaEditor.PKScriptGenerator.SRActions.Set:
 								ActionDescription += "set its value to";
 								break;
-							case WeltaRiaEditor.PKScriptGenerator.SRActions.IncreaseValue:
+							case WeltaRiaEditor.PKScriptGenerator.SRActions.PlusEquals:
 								ActionDescription += "increase its value by";
 								break;
-							case WeltaRiaEditor.PKScriptGenerator.SRActions.MultiplyValue:
+							case WeltaRiaEditor.PKScriptGenerator.SRActions.TimesEquals:
 								ActionDescription += "multiply its value by";
 								break;
 						}
@@ -462,10 +461,10 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 						// the action text without one.
 						switch (SetParameterValueRule.Parameter.ValueType)
 						{
-							case ParametricParameterValueTypes.Float:
+							case ParametricParameterValueTypes.NumericValue:
 								ActionDescription += " " + SetParameterValueRule.FloatValue.ToString();
 								break;
-							case ParametricParameterValueTypes.String:
+							case ParametricParameterValueTypes.StringValue:
 								ActionDescription += " " + SetParameterValueRule.StringValue;
 								break;
 						}
@@ -565,7 +564,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 				ConstructedDescription = (SqlRoutines.ExecuteSQLQuery(CoreSettings.CurrentSystemSettings.ParadigmPlusConnection, "SELECT DisplayName FROM Templates WHERE ID = " + SourceRule.SeriesID + " AND Type = " + Convert.ToInt32(TemplateTypes.Series))).Tables[0].Rows[0]["DisplayName"].ToString();
 				// Series names keep their stored case, while product type and shape names below
 				// are lower-cased.
-				if (SourceRule.ConditionTypes.SeriesCondition == ConditionTypes.NOT_EQUALS)
+				if (SourceRule.ConditionTypes.SeriesCondition == ConditionTypes.NotEqual)
 				{
 					ToReturn += " non-" + ConstructedDescription + ", ";
 				}
@@ -575,11 +574,11 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 				}
 			}
 
-			if (SourceRule.ProductType != ProductTypes.NONE)
+			if (SourceRule.ProductType != ProductTypes.NotSpecified)
 			{
 				// The enum value itself is used as the template ID for the product type lookup.
 				ConstructedDescription = (SqlRoutines.ExecuteSQLQuery(CoreSettings.CurrentSystemSettings.ParadigmPlusConnection, "SELECT DisplayName FROM Templates WHERE ID = " + Convert.ToInt32(SourceRule.ProductType) + " AND Type = " + Convert.ToInt32(TemplateTypes.ProductType))).Tables[0].Rows[0]["DisplayName"].ToString();
-				if (SourceRule.ConditionTypes.ProductTypeCondition == ConditionTypes.NOT_EQUALS)
+				if (SourceRule.ConditionTypes.ProductTypeCondition == ConditionTypes.NotEqual)
 				{
 					ToReturn += " non-" + ConstructedDescription.ToLower() + ", ";
 				}
@@ -589,10 +588,10 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 				}
 			}
 
-			if (SourceRule.Shape != WindowTypes.None)
+			if (SourceRule.Shape != WindowTypes.NotSet)
 			{
 				ConstructedDescription = (SqlRoutines.ExecuteSQLQuery(CoreSettings.CurrentSystemSettings.ParadigmPlusConnection, "SELECT DisplayName FROM Templates WHERE ID = " + Convert.ToInt32(SourceRule.Shape) + " AND Type = " + Convert.ToInt32(TemplateTypes.Shape))).Tables[0].Rows[0]["DisplayName"].ToString();
-				if (SourceRule.ConditionTypes.ShapeCondition == ConditionTypes.NOT_EQUALS)
+				if (SourceRule.ConditionTypes.ShapeCondition == ConditionTypes.NotEqual)
 				{
 					ToReturn += " non-" + ConstructedDescription.ToLower() + ", ";
 				}
@@ -602,12 +601,12 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 				}
 			}
 
-			if(SourceRule.ShapeGroup != ShapeGroups.None)
+			if(SourceRule.ShapeGroup != ShapeGroups.NotSpecified)
 			{
 				string ShapeGroupDescription;
 				// Polygon_Non has no readable enum name, so it gets spelled-out wording. Other
 				// shape groups use their enum name lower-cased.
-				if(SourceRule.ShapeGroup == ShapeGroups.Polygon_Non)
+				if(SourceRule.ShapeGroup == ShapeGroups.PolygonNotRectangle)
 				{
 					ShapeGroupDescription = "non-rectangle polygon";
 				}
@@ -615,7 +614,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 				{
 					ShapeGroupDescription = SourceRule.ShapeGroup.ToString().ToLower();
 				}
-				if (SourceRule.ConditionTypes.ShapeGroupCondition == ConditionTypes.NOT_EQUALS)
+				if (SourceRule.ConditionTypes.ShapeGroupCondition == ConditionTypes.NotEqual)
 				{
 					ToReturn += " non-" + ShapeGroupDescription + ", ";
 				}
@@ -645,10 +644,10 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 
 			// Each mid-condition clause starts with a space so clauses can be concatenated
 			// directly.
-			if (SourceRule.BaseProductType != ProductTypes.NONE)
+			if (SourceRule.BaseProductType != ProductTypes.NotSpecified)
 			{
 				ConstructedDescription = (SqlRoutines.ExecuteSQLQuery(CoreSettings.CurrentSystemSettings.ParadigmPlusConnection, "SELECT DisplayName FROM Templates WHERE ID = " + Convert.ToInt32(SourceRule.BaseProductType) + " AND Type = " + Convert.ToInt32(TemplateTypes.ProductType))).Tables[0].Rows[0]["DisplayName"].ToString();
-				if (SourceRule.ConditionTypes.BaseProductTypeCondition == ConditionTypes.NOT_EQUALS)
+				if (SourceRule.ConditionTypes.BaseProductTypeCondition == ConditionTypes.NotEqual)
 				{
 					ToReturn += " where the base product type is not " + ConstructedDescription.ToLower();
 				}
@@ -664,7 +663,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 				// configurations are looked up by enum value as template ID.
 				if (SourceRule.ProductConfiguration == ProductConfigurations.Standard)
 				{
-					if (SourceRule.ConditionTypes.ProductConfigurationCondition == ConditionTypes.NOT_EQUALS)
+					if (SourceRule.ConditionTypes.ProductConfigurationCondition == ConditionTypes.NotEqual)
 					{
 						ToReturn += " not in a standard configuration";
 					}
@@ -675,8 +674,8 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 				}
 				else
 				{
-					ConstructedDescription = (SqlRoutines.ExecuteSQLQuery(CoreSettings.CurrentSystemSettings.ParadigmPlusConnection, "SELECT DisplayName FROM Templates WHERE ID = " + Convert.ToInt32(SourceRule.ProductConfiguration) + " AND Type = " + Convert.ToInt32(TemplateTypes.Configuration))).Tables[0].Rows[0]["DisplayName"].ToString();
-					if (SourceRule.ConditionTypes.ProductConfigurationCondition == ConditionTypes.NOT_EQUALS)
+					ConstructedDescription = (SqlRoutines.ExecuteSQLQuery(CoreSettings.CurrentSystemSettings.ParadigmPlusConnection, "SELECT DisplayName FROM Templates WHERE ID = " + Convert.ToInt32(SourceRule.ProductConfiguration) + " AND Type = " + Convert.ToInt32(TemplateTypes.ProductConfiguration))).Tables[0].Rows[0]["DisplayName"].ToString();
+					if (SourceRule.ConditionTypes.ProductConfigurationCondition == ConditionTypes.NotEqual)
 					{
 						ToReturn += " not in a " + ConstructedDescription.ToLower() + " configuration";
 					}
@@ -687,10 +686,10 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 				}
 			}
 
-			if (SourceRule.SubUnitType != SubUnitTypes.None)
+			if (SourceRule.SubUnitType != (SubUnitTypes)(-1))
 			{
 				ConstructedDescription = (SqlRoutines.ExecuteSQLQuery(CoreSettings.CurrentSystemSettings.ParadigmPlusConnection, "SELECT DisplayName FROM Templates WHERE ID = " + Convert.ToInt32(SourceRule.SubUnitType) + " AND Type = " + Convert.ToInt32(TemplateTypes.SubUnitType))).Tables[0].Rows[0]["DisplayName"].ToString();
-				if (SourceRule.ConditionTypes.SubUnitTypeCondition == ConditionTypes.NOT_EQUALS)
+				if (SourceRule.ConditionTypes.SubUnitTypeCondition == ConditionTypes.NotEqual)
 				{
 					ToReturn += " where sub unit type is not " + ConstructedDescription.ToLower();
 				}
@@ -704,7 +703,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 			// clause.
 			if(SourceRule.SubUnitName != null)
 			{
-				if (SourceRule.ConditionTypes.SubUnitNameCondition == ConditionTypes.NOT_EQUALS)
+				if (SourceRule.ConditionTypes.SubUnitNameCondition == ConditionTypes.NotEqual)
 				{
 					ToReturn += " where sub unit name is not " + SourceRule.SubUnitName;
 				}
@@ -716,7 +715,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 
 			if (SourceRule.CustomConditionFunction != null)
 			{
-				if (SourceRule.ConditionTypes.CustomConditionCondition == ConditionTypes.NOT_EQUALS)
+				if (SourceRule.ConditionTypes.CustomConditionCondition == ConditionTypes.NotEqual)
 				{
 					ToReturn += " where the custom condition " + SourceRule.CustomConditionFunction.Name + " is not met";
 				}
@@ -727,43 +726,43 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 			}
 
 			// STANDARD means neither dimension is custom. NONE means no sizing condition at all.
-			if (SourceRule.CustomSizing != CustomSizings.NONE)
+			if (SourceRule.CustomSizing != CustomSizings.NotSpecified)
 			{
 				switch (SourceRule.CustomSizing)
 				{
-					case CustomSizings.STANDARD:
+					case CustomSizings.None:
 						ToReturn += " where the size of the unit is not custom";
 						break;
-					case CustomSizings.CUSTOM_WIDTH:
+					case CustomSizings.CustomWidth:
 						ToReturn += " where the width of the unit is custom";
 						break;
-					case CustomSizings.CUSTOM_HEIGHT:
+					case CustomSizings.CustomHeight:
 						ToReturn += " where the height of the unit is custom";
 						break;
-					case CustomSizings.CUSTOM:
+					case CustomSizings.CustomBoth:
 						ToReturn += " where both the width and height of the unit is custom";
 						break;
 				}
 			}
 
 			// Location values outside the listed cases add nothing.
-			if(SourceRule.WindowLocation != StandardWindowLocations.None)
+			if(SourceRule.WindowLocation != StandardWindowLocations.NotSpecified)
 			{
 				switch (SourceRule.WindowLocation)
 				{
-					case StandardWindowLocations.Single:
+					case StandardWindowLocations.Standard:
 						ToReturn += " where there is only one window in the configuration";
 						break;
-					case StandardWindowLocations.LeftMost:
+					case StandardWindowLocations.LeftFlank:
 						ToReturn += " where the unit is the left most";
 						break;
-					case StandardWindowLocations.RightMost:
+					case StandardWindowLocations.RightFlank:
 						ToReturn += " where the unit is the right most";
 						break;
-					case StandardWindowLocations.OffCenterLeft:
+					case StandardWindowLocations.LeftCenter:
 						ToReturn += " where the unit is left of the center but not left most";
 						break;
-					case StandardWindowLocations.OffCenterRight:
+					case StandardWindowLocations.RightCenter:
 						ToReturn += " where the unit is right of the center but not right most";
 						break;
 					case StandardWindowLocations.Center:

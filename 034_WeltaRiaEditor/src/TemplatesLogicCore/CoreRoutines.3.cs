@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
 using System.Data;
-using GigaBaseGeneratorForPK.PKAccess;
 using System.Data.SqlClient;
 using WeltaRiaEditor.PKScriptGenerator;
 using TenTec.Windows.iGridLib;
@@ -39,47 +38,47 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                 // Equals, leaves Condition empty, so the text ends at "group ".
                 switch (SourceRule.Source.QuestionConditionType)
                 {
-                    case QuestionConditionTypes.Checkbox:
+                    case QuestionConditionTypes.MultiChoiceAnswer:
                         switch (SourceRule.ConditionTypes.SourceQuestionCondition)
                         {
-                            case ConditionTypes.Is:
+                            case ConditionTypes.Equal:
                                 Condition = "is set to " + SourceRule.Source.AnswerName;
                                 break;
-                            case ConditionTypes.IsNot:
+                            case ConditionTypes.NotEqual:
                                 Condition = "is not set to " + SourceRule.Source.AnswerName;
                                 break;
                         }
                         break;
-                    case QuestionConditionTypes.Text:
+                    case QuestionConditionTypes.FreeText:
                         switch (SourceRule.ConditionTypes.SourceQuestionCondition)
                         {
-                            case ConditionTypes.Equals:
+                            case ConditionTypes.Equal:
                                 Condition = "equals \"" + SourceRule.Source.AnswerValue + "\"";
                                 break;
-                            case ConditionTypes.DoesNotEqual:
+                            case ConditionTypes.NotEqual:
                                 Condition = "does not equal \"" + SourceRule.Source.AnswerValue + "\"";
                                 break;
                         }
                         break;
-                    case QuestionConditionTypes.Dimension:
+                    case QuestionConditionTypes.FreeNumeric:
                         switch (SourceRule.ConditionTypes.SourceQuestionCondition)
                         {
-                            case ConditionTypes.Equals:
+                            case ConditionTypes.Equal:
                                 Condition = "equals " + SourceRule.Source.AnswerValue;
                                 break;
-                            case ConditionTypes.DoesNotEqual:
+                            case ConditionTypes.NotEqual:
                                 Condition = "does not equals " + SourceRule.Source.AnswerValue;
                                 break;
                             case ConditionTypes.LessThan:
                                 Condition = "is less than " + SourceRule.Source.AnswerValue;
                                 break;
-                            case ConditionTypes.LessThanOrEqualTo:
+                            case ConditionTypes.LessThanOrEqual:
                                 Condition = "is less than or equal to " + SourceRule.Source.AnswerValue;
                                 break;
                             case ConditionTypes.GreaterThan:
                                 Condition = "is greater than " + SourceRule.Source.AnswerValue;
                                 break;
-                            case ConditionTypes.GreaterThanOrEqualTo:
+                            case ConditionTypes.GreaterThanOrEqual:
                                 Condition = "is greater than or equal to " + SourceRule.Source.AnswerValue;
                                 break;
                         }
@@ -88,8 +87,8 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 
                 switch (SourceRule.Source.Type)
                 {
-                    case SimpleRuleQuestionTypes.Window:
-                        if (SourceRule.ConditionTypes.SourceQuestionCondition == ConditionTypes.Is)
+                    case SimpleRuleQuestionTypes.WindowQuestion:
+                        if (SourceRule.ConditionTypes.SourceQuestionCondition == ConditionTypes.Equal)
                         {
                             Result += " where the " + SourceRule.Source.QuestionName + " window question in the " + SourceRule.Source.GroupName + " group " + Condition;
                         }
@@ -98,8 +97,8 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                             Result += " where the " + SourceRule.Source.QuestionName + " window question in the " + SourceRule.Source.GroupName + " group " + Condition;
                         }
                         break;
-                    case SimpleRuleQuestionTypes.Wrapping:
-                        if (SourceRule.ConditionTypes.SourceQuestionCondition == ConditionTypes.Is)
+                    case SimpleRuleQuestionTypes.WrappingQuestion:
+                        if (SourceRule.ConditionTypes.SourceQuestionCondition == ConditionTypes.Equal)
                         {
                             Result += " where the " + SourceRule.Source.QuestionName + " wrapping question in the " + SourceRule.Source.GroupName + " group " + Condition;
                         }
@@ -109,7 +108,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                         }
                         break;
                     case SimpleRuleQuestionTypes.Grille:
-                        if (SourceRule.ConditionTypes.SourceQuestionCondition == ConditionTypes.Is)
+                        if (SourceRule.ConditionTypes.SourceQuestionCondition == ConditionTypes.Equal)
                         {
                             Result += " where the " + SourceRule.Source.QuestionName + " grille question " + Condition;
                         }
@@ -121,7 +120,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                     case SimpleRuleQuestionTypes.GrilleApp:
                         // GrilleApp and GrillePattern do not use Condition. Any condition other
                         // than IsNot is worded as "with".
-                        if (SourceRule.ConditionTypes.SourceQuestionCondition != ConditionTypes.IsNot)
+                        if (SourceRule.ConditionTypes.SourceQuestionCondition != ConditionTypes.NotEqual)
                         {
                             Result += " with " + SourceRule.Source.AnswerName + " grilles";
                         }
@@ -131,7 +130,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                         }
                         break;
                     case SimpleRuleQuestionTypes.GrillePattern:
-                        if (SourceRule.ConditionTypes.SourceQuestionCondition != ConditionTypes.IsNot)
+                        if (SourceRule.ConditionTypes.SourceQuestionCondition != ConditionTypes.NotEqual)
                         {
                             Result += " with a " + SourceRule.Source.AnswerName + " grille pattern";
                         }
@@ -140,8 +139,8 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                             Result += " without a " + SourceRule.Source.AnswerName + " grille pattern";
                         }
                         break;
-                    case SimpleRuleQuestionTypes.Dimension:
-                        if (SourceRule.ConditionTypes.SourceQuestionCondition == ConditionTypes.Is)
+                    case SimpleRuleQuestionTypes.WindowDimension:
+                        if (SourceRule.ConditionTypes.SourceQuestionCondition == ConditionTypes.Equal)
                         {
                             Result += " where the " + SourceRule.Source.DimensionName + " window dimension " + Condition;
                         }
@@ -279,7 +278,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                         // A default question type is filled in only when none is set. Any type
                         // already on the target is kept. GrilleSetCell is not given a default here
                         // and stays None.
-                        if (SourceRule.Target.Type == SimpleRuleQuestionTypes.None)
+                        if (SourceRule.Target.Type == SimpleRuleQuestionTypes.NotSet)
                         {
                             switch (SourceRule.RuleType)
                             {
@@ -291,11 +290,11 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                                     break;
                                 case SimpleRuleTypes.SubfolderMerge:
                                 case SimpleRuleTypes.SetSubfolder:
-                                    SourceRule.Target.Type = SimpleRuleQuestionTypes.Window;
+                                    SourceRule.Target.Type = SimpleRuleQuestionTypes.WindowQuestion;
                                     break;
                                 case SimpleRuleTypes.UnsetSubfolder:
                                 case SimpleRuleTypes.ResetQANote:
-                                    SourceRule.Target.Type = SimpleRuleQuestionTypes.Wrapping;
+                                    SourceRule.Target.Type = SimpleRuleQuestionTypes.WrappingQuestion;
                                     break;
                                 case SimpleRuleTypes.GrilleClearCell:
                                     SourceRule.Target.Type = SimpleRuleQuestionTypes.GrilleApp;
@@ -609,8 +608,8 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             {
                 switch (SourceRule.Source.Type)
                 {
-                    case SimpleRuleQuestionTypes.Window:
-                    case SimpleRuleQuestionTypes.Wrapping:
+                    case SimpleRuleQuestionTypes.WindowQuestion:
+                    case SimpleRuleQuestionTypes.WrappingQuestion:
                     case SimpleRuleQuestionTypes.Grille:
                         // Grille questions are matched without a question group, so only Window
                         // and Wrapping sources need a GroupID.

@@ -354,7 +354,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 
       switch (SourceRuleQuestion.Type)
       {
-        case PKScriptGenerator.SimpleRuleQuestionTypes.PK_Question:
+        case PKScriptGenerator.SimpleRuleQuestionTypes.WindowQuestion:
           if (SourceRuleQuestion.QuestionID != Guid.Empty)
           {
             //get its respective group first.
@@ -402,7 +402,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             NewID = TemplatesLogicCore.CoreRoutines.SqlRoutines.ExecuteSQLQuery(CoreSettings.CurrentSystemSettings.ParadigmPlusConnection, "INSERT INTO SimpleRuleQuestions (QuestionGroupID) VALUES ('" + GroupQueryResult + "') SELECT scope_identity() as NewID").Tables[0].Rows[0]["NewID"].ToString();
           }
           break;
-        case PKScriptGenerator.SimpleRuleQuestionTypes.PK_WrappingQuestion:
+        case PKScriptGenerator.SimpleRuleQuestionTypes.WrappingQuestion:
           if (SourceRuleQuestion.QuestionID != Guid.Empty)
           {
             //get its respective group first.
@@ -450,7 +450,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             NewID = TemplatesLogicCore.CoreRoutines.SqlRoutines.ExecuteSQLQuery(CoreSettings.CurrentSystemSettings.ParadigmPlusConnection, "INSERT INTO SimpleRuleQuestions (WrappingQuestionGroupID) VALUES ('" + GroupQueryResult + "')SELECT scope_identity() as NewID").Tables[0].Rows[0]["NewID"].ToString();
           }
           break;
-        case PKScriptGenerator.SimpleRuleQuestionTypes.Grille_Question:
+        case PKScriptGenerator.SimpleRuleQuestionTypes.GrilleAppQuestion:
           switch (SourceRuleQuestion.QuestionConditionType)
           {
             case PKScriptGenerator.QuestionConditionTypes.NotSelected:
@@ -489,10 +489,10 @@ namespace WeltaRiaEditor.TemplatesLogicCore
         case PKScriptGenerator.SimpleRuleQuestionTypes.Grille_InputValue:
           NewID = TemplatesLogicCore.CoreRoutines.SqlRoutines.ExecuteSQLQuery(CoreSettings.CurrentSystemSettings.ParadigmPlusConnection, "INSERT INTO SimpleRuleQuestions (GrilleAppID) VALUES ('" + TemplatesLogicCore.CoreRoutines.GetSQLSafeString(SourceRuleQuestion.AnswerValue) + "')SELECT scope_identity() as NewID").Tables[0].Rows[0]["NewID"].ToString();
           break;
-        case PKScriptGenerator.SimpleRuleQuestionTypes.Grille_OptionPattern:
+        case PKScriptGenerator.SimpleRuleQuestionTypes.GrillePattern:
           NewID = TemplatesLogicCore.CoreRoutines.SqlRoutines.ExecuteSQLQuery(CoreSettings.CurrentSystemSettings.ParadigmPlusConnection, "INSERT INTO SimpleRuleQuestions (GrillePatternID) VALUES ('" + TemplatesLogicCore.CoreRoutines.GetSQLSafeString(SourceRuleQuestion.AnswerValue) + "')SELECT scope_identity() as NewID").Tables[0].Rows[0]["NewID"].ToString();
           break;
-        case PKScriptGenerator.SimpleRuleQuestionTypes.Query_DimensionValue:
+        case PKScriptGenerator.SimpleRuleQuestionTypes.WindowDimension:
           switch (SourceRuleQuestion.QuestionConditionType)
           {
             case PKScriptGenerator.QuestionConditionTypes.Selected:

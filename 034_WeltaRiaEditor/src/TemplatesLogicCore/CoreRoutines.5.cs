@@ -87,7 +87,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                 // NULL when no value modifier is set.
                 Values.Add((SourceRule.ValuePriceModID > 0) ? Convert.ToInt32(SourceRule.ValuePriceModProperty).ToString() : "NULL");
             }
-            if (SourceRule.ValueStandardPricingVariable != PKScriptGenerator.PricingStandardVariables.NoneDefined)
+            if (SourceRule.ValueStandardPricingVariable != PKScriptGenerator.PricingStandardVariables.NotSet)
             {
                 Fields.Add("ValueStandardPricingVariable");
                 Values.Add(Convert.ToInt32(SourceRule.ValueStandardPricingVariable).ToString());
@@ -158,7 +158,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                 Values.Add("NULL");
             }
 
-            if (SourceRule.RoundingDirection != PKScriptGenerator.RoundingDirections.NoneDefined)
+            if (SourceRule.RoundingDirection != PKScriptGenerator.RoundingDirections.None)
             {
                 Fields.Add("RoundingDirection");
                 Values.Add(Convert.ToInt32(SourceRule.RoundingDirection).ToString());
@@ -217,7 +217,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             Fields.Add("TargetParametric");
             // For visibility rules the target is the parametric itself. For parameter-value rules
             // it is the parametric that owns the parameter.
-            if (SourceRule.DrawingRuleType == PKScriptGenerator.DrawingRuleTypes.SetParametricVisibility)
+            if (SourceRule.DrawingRuleType == PKScriptGenerator.DrawingRuleTypes.SetParametric)
             {
                 Values.Add(((PKScriptGenerator.SetParametricDrawingRule)
                     SourceRule).Parametric.ID.ToString());

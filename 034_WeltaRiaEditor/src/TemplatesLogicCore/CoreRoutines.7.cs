@@ -8,7 +8,7 @@ using System.Threading;
 
 namespace WeltaRiaEditor.TemplatesLogicCore
 {
-    public class CoreRoutines
+    public partial class CoreRoutines
     {
         public delegate void StatusUpdateDelegate(string Message, int MinValue, int MaxValue, int CurrentValue);
         public class SqlRoutines

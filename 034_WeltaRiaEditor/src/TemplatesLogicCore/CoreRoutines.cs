@@ -80,7 +80,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                         break;
                     }
 
-                case SimpleRuleTypes.SetParameterValueDrawingRule:
+                case SimpleRuleTypes.SetDrawingParameterValue:
                     {
                         // Passing 0 keeps only rules whose assigned parametric ID is 0, not all
                         // set-parameter rules.
@@ -133,7 +133,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
             List<SetParameterValueDrawingRule> ReturnList = new List<SetParameterValueDrawingRule>();
 
             foreach(SetParameterValueDrawingRule Rule in ADrawingRule.GetAllFromDatabase(
-                CoreSettings.CurrentSystemSettings.ParadigmPlusConnectionString, SimpleRuleTypes.SetParameterValueDrawingRule))
+                CoreSettings.CurrentSystemSettings.ParadigmPlusConnectionString, SimpleRuleTypes.SetDrawingParameterValue))
             {
                 // Reading Rule.Parameter.AssignedParametric assumes every loaded rule has both
                 // set; an unset one throws.
@@ -205,7 +205,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 		{
 			switch (SourceType)
 			{
-				case SimpleRuleTypes.PricingRule: 
+				case SimpleRuleTypes.Pricing: 
 				case SimpleRuleTypes.MDataPricingRule:
 				{
 					return true;
@@ -232,7 +232,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
 			switch (SourceType)
 			{
 				case SimpleRuleTypes.DrawingRule: 
-                case SimpleRuleTypes.SetParameterValueDrawingRule: 
+                case SimpleRuleTypes.SetDrawingParameterValue: 
 				{
 					return true;
 				}
@@ -305,7 +305,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                                 {
                                     // Any condition other than does_not_equal is read as "on the",
                                     // with no negation.
-                                    if (Rule.ConditionTypes.TargetAssemblyCondition == ConditionTypes.does_not_equal)
+                                    if (Rule.ConditionTypes.TargetAssemblyCondition == ConditionTypes.NotEqual)
                                     {
                                         Desc += " not";
                                     }
@@ -339,7 +339,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                 // so ID 0 gives no text.
                 if (TempRule.TargetBaseUnit != null && TempRule.TargetBaseUnitID > 0)
                 {
-                    if (Rule.ConditionTypes.TargetBaseUnitCondition == ConditionTypes.does_not_equal)
+                    if (Rule.ConditionTypes.TargetBaseUnitCondition == ConditionTypes.NotEqual)
                     {
                         Desc += " not";
                     }
@@ -378,7 +378,7 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                                 // is not null.
                                 if (TempRule.TargetPartID >= 0)
                                 {
-                                    if (Rule.ConditionTypes.TargetPartCondition == ConditionTypes.does_not_equal)
+                                    if (Rule.ConditionTypes.TargetPartCondition == ConditionTypes.NotEqual)
                                     {
                                         Desc += " not";
                                     }
@@ -577,49 +577,49 @@ namespace WeltaRiaEditor.TemplatesLogicCore
                             break;
                         }
 
-                    case SRActions.ReplaceValue:
+                    case SRActions.Set:
                         {
                             Desc = "Set the {TARGET} equal to";
 
                             break;
                         }
 
-                    case SRActions.IncrementValue:
+                    case SRActions.PlusEquals:
                         {
                             Desc = "Increase the {TARGET} by";
 
                             break;
                         }
 
-                    case SRActions.DecrementValue:
+                    case SRActions.MinusEquals:
                         {
                             Desc = "Decrease the {TARGET} by";
 
                             break;
                         }
 
-                    case SRActions.MultiplyValue:
+                    case SRActions.TimesEquals:
                         {
                             Desc = "Multiply the {TARGET} by";
 
                             break;
                         }
 
-                    case SRActions.DivideValue:
+                    case SRActions.DivideEquals:
                         {
                             Desc = "Divide the {TARGET} by";
 
                             break;
                         }
 
-                    case SRActions.SuffixValue:
+                    case SRActions.ConcatenateA2B:
                         {
                             Desc = "Suffix the {TARGET} with";
 
                             break;
                         }
 
-                    case SRActions.PrefixValue:
+                    case SRActions.ConcatenateB2A:
                         {
                             Desc = "Prefix the {TARGET} with";
 

@@ -6,7 +6,7 @@ using System.Drawing;
 using System.Drawing.Drawing2D;
 
 using WeltaRia.PKLibrary;
-using WeltaRia.PKLibrary.SharedLibrary;
+using static WeltaRia.PKLibrary.SharedLibrary;
 using IComponent = WeltaRia.PKLibrary.IComponent;
 
 namespace ZALDETIA.TELDATORDesigner.Controls.TELDATORRenderControl

@@ -10,7 +10,7 @@ using System.Windows.Forms;
 
 using ZALDETIA.TELDATORDesigner.Controls.Forms;
 using WeltaRia;
-using WeltaRia.PKLibrary.SharedLibrary;
+using static WeltaRia.PKLibrary.SharedLibrary;
 using WeltaRia.PKLibrary;
 using ZALDETIA.TELDATORCore.Elements.Model;
 using ZALDETIA.TELDATORCore.Elements.ConnectionPoint;

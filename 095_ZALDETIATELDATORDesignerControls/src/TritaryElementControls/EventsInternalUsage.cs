@@ -48,4 +48,13 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
         }
         #endregion
     }
+    public class ModelOverviewActionEventArgs : EventArgs
+    {
+        /// <summary>
+        /// The model overview (a stored simple or complex model) that the action is for.
+        /// </summary>
+        public ModelOverviewActionEventArgs(ModelOverview NewModel) { Model = NewModel; }
+
+        public ModelOverview Model { get; protected set; }
+    }
 }

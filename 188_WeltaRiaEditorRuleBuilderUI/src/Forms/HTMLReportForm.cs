@@ -3,16 +3,9 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
-using ZALDETIA.LanguageGuideUtilities;
-using WeltaRiaEditor.Model.ViewModel;
 using WeltaRiaEditor.PKScriptGenerator;
-using WeltaRiaEditor.RuleBuilder.Core.Interface;
-using WeltaRiaEditor.RuleBuilder.UI.Resources;
-using WeltaRiaEditor.RuleBuilder.UI.Utilities;
 using TenTec.Windows.iGridLib;
-using ErrorReportGroup = WeltaRiaEditor.RuleBuilder.UI.Utilities.ErrorReportGroup;
 using System.Data.SqlTypes;
-using WeltaRiaEditor.RuleBuilder.Core.Logic;
 
 namespace WeltaRiaEditor.RuleBuilder.UI.Forms {
 	public class HTMLReportForm : Form {

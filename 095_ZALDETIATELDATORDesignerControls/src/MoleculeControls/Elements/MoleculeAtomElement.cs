@@ -1,7 +1,6 @@
 using System;
 using System.Drawing;
 
-using ZALDETIA.TELDATORCore.Parsers;
 
 namespace ZALDETIA.TELDATORDesigner.Controls.MoleculeControls.Elements
 {

@@ -15,7 +15,7 @@ namespace ZALDETIA.TELDATORCore.Elements.Model
 {
     #region Public Abstract Classes
 
-    public abstract class AModel : Elements.AEDMLElement
+    public abstract class AModel : AEDMLElement
     {
         #region Constructors
 
@@ -1032,11 +1032,11 @@ namespace ZALDETIA.TELDATORCore.Elements.Model
             oDrawMeLayersMethod.Statements.Add(new CodeVariableDeclarationStatement(typeof(ArrayList), "ReturnValue", new CodeObjectCreateExpression(typeof(ArrayList))));
             // The base layers are gathered first, and then the layers of every attached anchor
             // element in anchor order. Later entries therefore belong to the anchored elements.
-            oDrawMeLayersMethod.Statements.Add(new CodeMethodInvokeExpression(new CodeArgumentReferenceExpression("ReturnValue"), "AddRange", new CodeMethodInvokeExpression(new CodeBaseReferenceExpression(), "DrawMeLayers", new CodeArgumentReferenceExpression("oALLayers"))));
+            oDrawMeLayersMethod.Statements.Add(new CodeMethodInvokeExpression(new CodeArgumentReferenceExpression("ReturnValue"), "AddRange", new CodeMethodInvokeExpression(new CodeBaseReferenceExpression(), "DrawMeLayers", new CodeDirectionExpression(FieldDirection.Ref, new CodeArgumentReferenceExpression("oALLayers")))));
 
             foreach (Elements.ConnectionPoint.AnchorConnectionPoint oAnchorPoint in this.AnchorPoints)
             {
-                oDrawMeLayersMethod.Statements.Add(new CodeConditionStatement(new CodeBinaryOperatorExpression(new CodePropertyReferenceExpression(new CodeThisReferenceExpression(), oAnchorPoint.ID), CodeBinaryOperatorType.IdentityInequality, new CodePrimitiveExpression(null)), new CodeStatement[] { new CodeExpressionStatement(new CodeMethodInvokeExpression(new CodeArgumentReferenceExpression("ReturnValue"), "AddRange", new CodeMethodInvokeExpression(new CodePropertyReferenceExpression(new CodeThisReferenceExpression(), oAnchorPoint.ID), "DrawMeLayers", new CodeArgumentReferenceExpression("oALLayers")))) }));
+                oDrawMeLayersMethod.Statements.Add(new CodeConditionStatement(new CodeBinaryOperatorExpression(new CodePropertyReferenceExpression(new CodeThisReferenceExpression(), oAnchorPoint.ID), CodeBinaryOperatorType.IdentityInequality, new CodePrimitiveExpression(null)), new CodeStatement[] { new CodeExpressionStatement(new CodeMethodInvokeExpression(new CodeArgumentReferenceExpression("ReturnValue"), "AddRange", new CodeMethodInvokeExpression(new CodePropertyReferenceExpression(new CodeThisReferenceExpression(), oAnchorPoint.ID), "DrawMeLayers", new CodeDirectionExpression(FieldDirection.Ref, new CodeArgumentReferenceExpression("oALLayers"))))) }));
             }
             oDrawMeLayersMethod.Statements.Add(new CodeMethodReturnStatement(new CodeArgumentReferenceExpression("ReturnValue")));
 

@@ -9,7 +9,12 @@ namespace ZALDETIA.BOMGenerator.Logic.DataObjects.ValueObjects
         FunctionLookup = 1,
         StoredProcedure = 2,
         Compound = 3,
-        CustomLogic = 4
+        CustomLogic = 4,
+        // The loaders and the select case logic name the standard rule so.
+        Standard = StandardRule,
+        StandardValue = StandardRule,
+        // No rule type: a rule of it is not built.
+        None = -1
     }
 
     public enum CompoundValueRuleTypes

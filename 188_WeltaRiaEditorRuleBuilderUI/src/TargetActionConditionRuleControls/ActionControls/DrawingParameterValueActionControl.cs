@@ -2,7 +2,6 @@ using System;
 using System.ComponentModel;
 using System.Windows.Forms;
 
-using WeltaRiaEditor.CommonLibrary;
 using WeltaRiaEditor.PKScriptGenerator;
 
 namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ActionControls

@@ -1,11 +1,8 @@
 #region Using Statements
 using System.Windows.Forms;
 using TenTec.Windows.iGridLib;
-using WeltaRiaEditor.RuleBuilder.Controls;
-using WeltaRiaEditor.RuleBuilder.Resources;
 using WeltaRiaEditor.TemplatesLogicCore;
 using WeltaRiaEditor.PKScriptGenerator;
-using WeltaRia.CommonLibrary;
 #endregion
 
 namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ActionControls

@@ -18,9 +18,7 @@ using zaldetia.RuleBuilder3DUI;
 using WeltaRia;
 using WeltaRiaEditor;
 using WeltaRiaEditor.PKScriptGenerator;
-using WeltaRiaEditor.RuleBuilder.Helpers;
 using WeltaRiaEditor.TemplatesLogicCore;
-using WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.IndividualRuleControls;
 
 namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ConditionControls
 {

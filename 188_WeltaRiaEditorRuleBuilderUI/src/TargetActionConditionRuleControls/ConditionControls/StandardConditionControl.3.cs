@@ -3,17 +3,12 @@ using System.ComponentModel;
 using System.Data;
 using TenTec.Windows.iGridLib;
 using System.Reflection;
-using WeltaRiaEditor.RuleBuilderCore;
 using System.Windows.Forms;
 using WeltaRiaEditor.PKScriptGenerator;
-using WeltaRiaEditor.ClassLibrary.ClassDefinitions;
 using ClassLibraryCore.DataAccess;
 using ClassLibraryCore.CoreRoutines;
-using WeltaRiaEditor.CommonLibrary;
-using WeltaRiaEditor.CommonLibrary.StaticClasses;
 using WeltaRiaEditor.TemplatesLogicCore.CoreRoutines;
 using WeltaRiaEditor.TemplatesLogicCore;
-using WeltaRiaEditor.RuleBuilderCore.RuleDefinitions;
 
 namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ConditionControls
 {

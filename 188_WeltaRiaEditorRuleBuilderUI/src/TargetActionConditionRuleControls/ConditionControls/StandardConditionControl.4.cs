@@ -7,7 +7,6 @@ using System.Windows.Forms;
 using TenTec.Windows.iGridLib;
 
 using WeltaRia;
-using WeltaRia.ConnectionProvider;
 using WeltaRiaEditor.PKScriptGenerator;
 using WeltaRiaEditor.TemplatesLogicCore;
 using WeltaRiaEditor.TemplatesLogicCore.CoreRoutines;

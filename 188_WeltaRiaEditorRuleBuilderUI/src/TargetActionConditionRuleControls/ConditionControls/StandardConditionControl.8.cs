@@ -1,8 +1,6 @@
 using System;
 using System.Windows.Forms;
-using WeltaRiaEditor.CommonLibrary;
 using WeltaRiaEditor.PKScriptGenerator;
-using WeltaRiaEditor.RuleBuilder.Core;
 using WeltaRiaEditor.RuleBuilder.UI.Forms;
 using WeltaRiaEditor.TemplatesLogicCore;
 using TenTec.Windows.iGridLib;

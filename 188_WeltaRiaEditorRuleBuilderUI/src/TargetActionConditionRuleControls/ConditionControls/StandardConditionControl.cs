@@ -3,7 +3,6 @@ using System.Windows.Forms;
 using System.Collections.Generic;
 using System.ComponentModel;
 using TenTec.Windows.iGridLib;
-using WeltaRiaEditor.Common;
 using WeltaRiaEditor.PKScriptGenerator;
 
 namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ConditionControls

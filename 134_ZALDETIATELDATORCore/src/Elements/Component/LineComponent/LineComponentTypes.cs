@@ -14,6 +14,9 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.LineComponent
         StartPointLengthAngle,
 
         [EnumDescription("Last Point / Length / Angle")]
-        LastPointLengthAngle
+        LastPointLengthAngle,
+
+        // The designer's controls name the last point form so.
+        LastPoint = LastPointLengthAngle
     }
 }

@@ -7,8 +7,7 @@ using ZALDETIA.TELDATORCore.Elements.Point;
 using ZALDETIA.TELDATORCore.Elements.Value;
 using ZALDETIA.TELDATORCore.Elements;
 using WeltaRia.PKLibrary;
-using WeltaRia.PKLibrary.SharedLibrary;
-using WeltaRia.CoreCAD;
+using static WeltaRia.PKLibrary.SharedLibrary;
 using DorroTo.RenderControl.Primes;
 
 namespace ZALDETIA.TELDATORCore.Elements.Component.LineComponent

@@ -6,8 +6,7 @@ using ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent;
 using ZALDETIA.TELDATORCore.Elements.Point;
 using ZALDETIA.TELDATORCore.Elements.Value;
 using WeltaRia.PKLibrary;
-using WeltaRia.PKLibrary.SharedLibrary;
-using WeltaRia.CoreCAD;
+using static WeltaRia.PKLibrary.SharedLibrary;
 using DorroTo.RenderControl.Primes;
 
 namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent

@@ -108,11 +108,11 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent
         #endregion
 
         #region ARadiusComponent Members
-        public override ARadiusComponent.RadiusComponentTypes RadiusComponentType
+        public override RadiusComponentTypes RadiusComponentType
         {
             get
             {
-                return ARadiusComponent.RadiusComponentTypes.CenterPointRadiusStartEndRadiusComponent;
+                return RadiusComponentTypes.CenterPointRadiusStartEndRadiusComponent;
             } // Get.
         } // RadiusComponentType.
         #endregion

@@ -100,11 +100,11 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent
         #endregion
 
         #region ARadiusComponent Members
-        public override ARadiusComponent.RadiusComponentTypes RadiusComponentType
+        public override RadiusComponentTypes RadiusComponentType
         {
             get
             {
-                return ARadiusComponent.RadiusComponentTypes.LastPointRadiusEndPointRadiusComponent;
+                return RadiusComponentTypes.LastPointRadiusEndPointRadiusComponent;
             } // Get.
         } // RadiusComponentType.
         #endregion

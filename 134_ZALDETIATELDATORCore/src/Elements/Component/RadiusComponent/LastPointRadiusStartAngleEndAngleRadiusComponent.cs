@@ -90,11 +90,11 @@ namespace ZALDETIA.TELDATORCore.Elements.Component.RadiusComponent
         #endregion
 
         #region ARadiusComponent Members
-        public override ARadiusComponent.RadiusComponentTypes RadiusComponentType
+        public override RadiusComponentTypes RadiusComponentType
         {
             get
             {
-                return ARadiusComponent.RadiusComponentTypes.LastPointRadiusStartAngleEndAngleRadiusComponent;
+                return RadiusComponentTypes.LastPointRadiusStartAngleEndAngleRadiusComponent;
             } // Get.
         } // RadiusComponentType.
         #endregion

@@ -2,8 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Windows.Forms;
-using ZALDETIA.ZalnoTix.PKScriptGenerator;
-using ZALDETIA.ZalnoTix.TemplatesLogicCore;
 using System.Data;
 
 namespace ZALDETIA.ZalnoTix.RuleBuilder.UI.TargetActionConditionRuleControls.ActionControls

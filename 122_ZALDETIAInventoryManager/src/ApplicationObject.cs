@@ -1,0 +1,16 @@
+// The inventory manager's application object (missing from the first commit; written from its callers: the part
+// converter here, and 135's schedule controls, which are handed one): the scheduler configuration it was set up with.
+using ZALDETIA.SchedulerNET;
+
+namespace ZALDETIA.InventoryManager
+{
+    public class ApplicationObject
+    {
+        public SchedulerConfiguration AppConfig { get; private set; }
+
+        public void Initialize(SchedulerConfiguration config)
+        {
+            AppConfig = config;
+        }
+    }
+}
