@@ -1275,6 +1275,12 @@ namespace DorroTo.GroupGrid {
         /// <summary>
         /// Drops saved and user sort state and applies the column defaults again.
         /// </summary>
+        /// <summary>Drops the sort of the given columns and applies the rest (the view library's adapters, 075).</summary>
+        public void ResetSort(List<GroupGridColumn> columns) {
+            columns.ForEach(c => c.SortIndex = -1);
+            ResetSort();
+        }
+
         public void ResetSort() {
             base.SortObject.Clear();
             SortIsOverridden = false;

@@ -100,7 +100,7 @@ namespace WeltaRia
         public event OnCustomMenuItemHandler CustomMenuItemClicked;
         public event OnCreateTemplate CreateQuoteFromTemplate;
 
-        private List<clsQuotation> m_lOpenQuotes;
+        protected List<clsQuotation> m_lOpenQuotes;
         protected List<Guid> m_lSelectedQuotes;
         private clsApplicationObject m_oAppObject;
         private WeltaRia.ProgrammingPoints.AProgrammingPoints m_oProgrammingPoints;
@@ -125,11 +125,11 @@ namespace WeltaRia
         private System.Windows.Forms.ToolStrip toolStripActions;
         private System.Windows.Forms.Panel panelMain;
         private System.Windows.Forms.ToolStripButton toolStripButtonDisplaySettings;
-        private TenTec.Windows.iGridLib.iGrid iGridProjects;
+        protected TenTec.Windows.iGridLib.iGrid iGridProjects;
         private TenTec.Windows.iGridLib.iGCellStyle iGrid1DefaultCellStyle;
         private TenTec.Windows.iGridLib.iGColHdrStyle iGrid1DefaultColHdrStyle;
         private TenTec.Windows.iGridLib.iGCellStyle iGrid1RowTextColCellStyle;
-        private System.Windows.Forms.ImageList imageListStatusIcons;
+        protected System.Windows.Forms.ImageList imageListStatusIcons;
         private System.Windows.Forms.ToolStripButton toolStripButtonExpandAll;
         private System.Windows.Forms.ToolStripButton toolStripButtonCollapseAll;
         private System.Windows.Forms.ContextMenuStrip contextMenuGrid;
@@ -195,7 +195,7 @@ namespace WeltaRia
         /// quote list, restores expansion, and creates the row styles. Most members dereference
         /// m_oAppObject and m_oCurrentView and would fail if called before it.
         /// </summary>
-        public void Initialize(clsApplicationObject oAO, SimpleQuoteOperations oSQO, bool ShowErrorsOnly, AProgrammingPoints programmingPoints)
+        public virtual void Initialize(clsApplicationObject oAO, SimpleQuoteOperations oSQO, bool ShowErrorsOnly, AProgrammingPoints programmingPoints)
         {
             FontFixer.Fix(this);
             m_oAppObject = oAO;
@@ -392,7 +392,7 @@ namespace WeltaRia
         /// This returns each distinct project name found on quote rows, in grid order. Group rows
         /// carry no Tag and are skipped.
         /// </summary>
-        public ArrayList Projects
+        public virtual ArrayList Projects
         {
             get
             {
@@ -412,7 +412,7 @@ namespace WeltaRia
             }
         }
 
-        public void MarkAsDownloadedForFolder(Guid QuoteID, global::ReasonForLocalDownloadMessage ModeDownloadedIn)
+        public virtual void MarkAsDownloadedForFolder(Guid QuoteID, global::ReasonForLocalDownloadMessage ModeDownloadedIn)
         {
         }
 
@@ -440,7 +440,7 @@ namespace WeltaRia
             m_lOpenQuotes.Add(oQuote);
         }
 
-        public void ForceLoadChildren(Guid quoteID)
+        public virtual void ForceLoadChildren(Guid quoteID)
         {
         }
 
@@ -505,7 +505,7 @@ namespace WeltaRia
                 iGridProjects.EndUpdate();
         }
 
-        public void ProjectManagerUpdate()
+        public virtual void ProjectManagerUpdate()
         {
             BuildQuoteList();
         }
@@ -514,7 +514,7 @@ namespace WeltaRia
         /// With the ReloadProjectTreeOnUpdate right, the whole list is reloaded. Otherwise only the
         /// one quote is refreshed, regrouped, and redrawn.
         /// </summary>
-        public void ProjectManagerUpdate(Guid QuoteID)
+        public virtual void ProjectManagerUpdate(Guid QuoteID)
         {
             if(m_oAppObject.User.ValidateSecurity("ReloadProjectTreeOnUpdate"))
             {
@@ -555,7 +555,7 @@ namespace WeltaRia
             }
         }
 
-        public bool CancelAllProjectFolderUpdates()
+        public virtual bool CancelAllProjectFolderUpdates()
         {
             return true;
         }
@@ -564,7 +564,7 @@ namespace WeltaRia
         /// Only the first matching row is selected. The SelectedQuote event fires only when
         /// RaiseEvent is true and a handler is attached.
         /// </summary>
-        public void SelectQuote(Guid QuoteID, bool RaiseEvent)
+        public virtual void SelectQuote(Guid QuoteID, bool RaiseEvent)
         {
             foreach (iGRow gridRow in iGridProjects.Rows)
             {
@@ -713,8 +713,14 @@ namespace WeltaRia
             }
         }
 
-        public void NewProject()
+        public virtual void NewProject()
         {
+        }
+
+        /// <summary>Raises CreateQuote for a project (the tree's project nodes).</summary>
+        protected void OnCreateQuote(string projectName)
+        {
+            if (CreateQuote != null) CreateQuote(projectName);
         }
 
         /// <summary>

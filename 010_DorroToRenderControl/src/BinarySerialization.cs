@@ -1,101 +1,13 @@
 // The binary serialization the drawing primes, layers and containers rest on (missing from the first commit):
-// a BinaryWriter/BinaryReader pair with compact integers, and the base classes that hand a shared writer down.
+// the base classes that hand a shared writer down. The writer and reader are WebCommon's (011), which the part's
+// files reach under their short names by the aliases below.
+global using SerializationWriter = global::WeltaRia.WebCommon.SerializationWriter;
+global using SerializationReader = global::WeltaRia.WebCommon.SerializationReader;
 using System;
 using System.Collections;
-using System.Collections.Generic;
-using System.Globalization;
-using System.IO;
 
 namespace DorroTo.RenderControl
 {
-	public class SerializationWriter : BinaryWriter
-	{
-		public SerializationWriter() : base(new MemoryStream()) { }
-
-		public SerializationWriter(Stream stream) : base(stream) { }
-
-		public void WriteOptimized(short value) { Write7BitEncodedInt((ushort)value); }
-
-		public void WriteOptimized(int value) { Write7BitEncodedInt(value); }
-
-		public void Write(Guid value) { Write(value.ToByteArray()); }
-
-		/// <summary>Strings may be null: a flag comes first.</summary>
-		public override void Write(string value)
-		{
-			base.Write(value != null);
-			if (value != null)
-				base.Write(value);
-		}
-
-		/// <summary>A byte array with its length first (-1 for null).</summary>
-		public override void Write(byte[] buffer)
-		{
-			WriteOptimized(buffer == null ? -1 : buffer.Length);
-			if (buffer != null)
-				base.Write(buffer);
-		}
-
-		public void Write<TKey, TValue>(Dictionary<TKey, TValue> value)
-		{
-			WriteOptimized(value.Count);
-			foreach (KeyValuePair<TKey, TValue> pair in value)
-			{
-				Write(Convert.ToString(pair.Key, CultureInfo.InvariantCulture));
-				Write(Convert.ToString(pair.Value, CultureInfo.InvariantCulture));
-			}
-		}
-
-		/// <summary>
-		/// A writer handed down by a parent keeps collecting (null is returned); otherwise the bytes written are returned.
-		/// </summary>
-		public static byte[] ReturnData(SerializationWriter writer, bool CalledFromParent)
-		{
-			if (CalledFromParent)
-				return null;
-			writer.Flush();
-			return ((MemoryStream)writer.BaseStream).ToArray();
-		}
-	}
-
-	public class SerializationReader : BinaryReader
-	{
-		public SerializationReader(byte[] data) : base(new MemoryStream(data)) { }
-
-		public SerializationReader(Stream stream) : base(stream) { }
-
-		public short ReadOptimizedInt16() { return (short)(ushort)Read7BitEncodedInt(); }
-
-		public int ReadOptimizedInt32() { return Read7BitEncodedInt(); }
-
-		public Guid ReadGuid() { return new Guid(ReadByteArray()); }
-
-		public override string ReadString() { return ReadBoolean() ? base.ReadString() : null; }
-
-		public byte[] ReadByteArray()
-		{
-			int length = ReadOptimizedInt32();
-			return length < 0 ? null : ReadBytes(length);
-		}
-
-		public Dictionary<TKey, TValue> ReadDictionary<TKey, TValue>()
-		{
-			int count = ReadOptimizedInt32();
-			Dictionary<TKey, TValue> result = new Dictionary<TKey, TValue>(count);
-			for (int i = 0; i < count; i++)
-			{
-				TKey key = (TKey)Convert.ChangeType(ReadString(), typeof(TKey), CultureInfo.InvariantCulture);
-				result[key] = (TValue)Convert.ChangeType(ReadString(), typeof(TValue), CultureInfo.InvariantCulture);
-			}
-			return result;
-		}
-
-		public static string GetVersionMismatchMessage()
-		{
-			return "The binary serialization was written by a version this program does not read.";
-		}
-	}
-
 	/// <summary>
 	/// Base of every class that saves itself in binary: the public methods make or take the stream, the derived
 	/// class writes and reads its fields.

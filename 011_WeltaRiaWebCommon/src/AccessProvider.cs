@@ -146,7 +146,9 @@ namespace WeltaRia.WebCommon
 		// Named by 009 (Form1.11, Form1.13).
 		Q_SAVE_OTHER_COMPUTER_STATUS = 58, CompanyBlockedForOrders = 59,
 	    // Members the business logic names (appended).
-	    SuccessNoErrors = Success
+	    SuccessNoErrors = Success,
+	    // Named by 118 (the load test wrapper): its own failures, before and at the server.
+	    InternalError = 60, InternalServerError = 61
 	}
 
     /// <summary>
@@ -436,7 +438,13 @@ namespace WeltaRia.WebCommon
         QuoteHashCode = UnitConfiguration,
         // Members the business logic names (appended).
         MD5 = 8,
-        Old = 9
+        Old = 9,
+        // Named by 254 (the custom line's hash).
+        MD5WithBargaining = 10,
+        // Named by 021 (the custom line's hash).
+        LineNumber = 11,
+        // Named by 091 (the XML EDI import) (appended).
+        ForUnitConfiguration = UnitConfiguration
     }
 
     public enum QuoteHashCodeTypeVersion
@@ -491,7 +499,16 @@ namespace WeltaRia.WebCommon
         WindowSetDimensionDisplayName,
         WindowDimensionDisplayName,
         MullAnswers,
-        MullValues
+        MullValues,
+        // The names the line item options and the dealer integration give them (appended), and the requests of the
+        // dealer integration's own answers.
+        Undefined = None, TemplateDisplayName = Template, GrilleApplication = GrilleAppQnA, WindowQuestionsAndAnswers = WindowQnA,
+        WindowGroupingQuestionsAnddAnswers = WrappingQnA, WindowSetDimension = WindowSetDimensionBackendNames,
+        WindowDimension = WindowDimensionBackendNames, WindowSetDimensionOptions = WindowSetDimensionDisplayName,
+        WindowDimensionOptions = WindowDimensionDisplayName, MullAnswer = MullAnswers, MullValue = MullValues,
+        MainProductAnswer = 11, MainProductPartNumber, PreentryCondition, QuestionAnswerCondition, QuestionBasicQuantity,
+        QuestionMultipleChoice, QuestionMultipleChoiceMultipleAnswers, QuestionMultipleChoiceQuantity, QuestionShortAnswer,
+        QuestionUserNumericQuantity
     }
 
     /// <summary>
@@ -501,7 +518,10 @@ namespace WeltaRia.WebCommon
     {
         Server = 0,
         Client = 1,
-        WebService = 2
+        WebService = 2,
+        // appended: the line item options on a brand database of their own, the dealer integration
+        Disconnected = 3,
+        DealerIntegration = 4
     }
 
 

@@ -1,6 +1,7 @@
 // The scheduler's small types that its classes name and no file of the first commit declares; written from their callers
 // in this part (the names and members they use, nothing more).
 using System;
+using System.Collections.Generic;
 
 namespace ZALDETIA.SchedulerNET
 {
@@ -55,6 +56,30 @@ namespace ZALDETIA.SchedulerNET
 
     /// <summary>The customer a group of work orders belongs to; held by CustomerWorkOrders, no file reads its members.</summary>
     public class CustomerInfo
+    {
+    }
+
+    // Lists of this part's data objects, and the window names, that the work order screens (218, and 189) name.
+    public class PartList : List<Part>
+    {
+    }
+
+    public class ReworkCodeList : List<ReworkCode>
+    {
+    }
+
+    public class EmployeeList : List<Employee>
+    {
+    }
+
+    /// <summary>A window of a line item and its name, which names the window's assemblies on the work order screens.</summary>
+    public class WindowAssemblyData
+    {
+        public string WindowID { get; set; }
+        public string Name { get; set; }
+    }
+
+    public class WindowAssemblyDataList : List<WindowAssemblyData>
     {
     }
 }

@@ -236,6 +236,40 @@ namespace ZALDETIA.SchedulerNET
             return item;
         }
 
+        // Read by 122 (the part converter), which hands item IDs and codes on as text.
+        /// <summary>An item master by its ID as text; null when the text is no ID or there is no such item.</summary>
+        public InventoryItem GetInventoryItem(string itemMasterID)
+        {
+            int id;
+            return int.TryParse(itemMasterID, out id) ? GetInventoryItem(id) : null;
+        }
+
+        /// <summary>An item master by its part code; null when there is none.</summary>
+        public InventoryItem GetInventoryItemByCode(string code)
+        {
+            DataTable table = Query("SELECT ID FROM dbo.ItemMasters WHERE Code = @Code", "@Code", code);
+            return table.Rows.Count > 0 ? GetInventoryItem(Convert.ToInt32(table.Rows[0]["ID"])) : null;
+        }
+
+        /// <summary>
+        /// Saves the change of an item's stock at one branch (the changed item against its copy from before the change) as
+        /// one inventory transaction of the reason and document type given, by the user of that ID.
+        /// </summary>
+        public void SaveInventoryItemByReason(InventoryItem original, InventoryItem changed, string reason, int branchID, string userID,
+            InventoryTransactionDocType documentType)
+        {
+            ItemLocation before = original.ItemLocations.Find(l => l.BranchID == branchID) ?? new ItemLocation();
+            ItemLocation after = changed.ItemLocations.Find(l => l.BranchID == branchID) ?? new ItemLocation();
+            using (SqlConnection conn = GetFENMEROConn())
+            using (SqlTransaction transaction = conn.BeginTransaction())
+            {
+                UpdateItemLocationAndInventoryTransaction(changed.ItemID, branchID, after.QuantityOnHand - before.QuantityOnHand, 0, 0, 0, 0,
+                    after.AvailableQuantity - before.AvailableQuantity, 0, reason, null, null, null, null, Guid.Empty, Guid.Empty, null, null, null,
+                    new Guid(userID), null, documentType, TransactionSources.InventoryManager, conn, transaction, null, 0);
+                transaction.Commit();
+            }
+        }
+
         /// <summary>
         /// One stock purchased-parts group per item (the item's purchase unit and cost, at the location named, when it has
         /// one there), for a purchase order to start from. Its one part orders what the item has on order (or, asked, what brings the location back to its reorder point).

@@ -26,5 +26,25 @@ namespace ZALDETIA.SchedulerNET
         public System.Guid ConfiguratorID { get; set; }
         public System.Guid ConfiguratorVersion { get; set; }
         public int PKVersion { get; set; }
+        // Read by 183 (the base binning module) and 201 (the Kval machine integration).
+        /// <summary>Bins on one cart, and the numbers the first bin and cart of a batch get.</summary>
+        public int BinsPerCart { get; set; }
+        public int StartingBinNumber { get; set; }
+        public int StartingCartNumber { get; set; }
+        /// <summary>The quoting client's database, named in the scheduler database's queries.</summary>
+        public string CenterPointDatabase { get; set; }
+        // Read by 218 (the work order screens).
+        /// <summary>The inventory database's connection string.</summary>
+        public string InventoryConnectionString { get; set; }
+        /// <summary>Whether the quoting client's database has its latest schema (line items keep no plain BOM XML).</summary>
+        public bool SwitchToLatestCenterpointDBSchemaVersion { get; set; }
+        // Read by 155 (TrackPoint mass maintenance).
+        /// <summary>The folder the mass maintenance keeps its pending changes in; empty for the current directory.</summary>
+        public string TrackPointMassMaintenanceFileLocation { get; set; } = string.Empty;
+        public string ParadigmPlusPartsConnectionString { get; set; }
+        public bool InventoryTransferRequest { get; set; }
+        public bool UseMultipleCurrencies { get; set; }
+        public bool ShowItemGroupIntegrationFields { get; set; }
+        public bool EnableAdvancedLotControl { get; set; }
     }
 }

@@ -16,8 +16,14 @@ namespace WeltaRia
 	/// model's callers use it; Windowset implements it. Its members are those that Windowset overrides.
 	/// The questions of a windowset are its layout questions, so it tracks their changes for the loaders.
 	/// </summary>
-	public abstract class AWindowset : MarshalByRefObject, ICloneable, IMulled, ITrackQuestionChanges2, ZALDETIA.CommonLibrary.ProductGroups.ProductGroupInterface
+	public abstract class AWindowset : MarshalByRefObject, ICloneable, IMulled, ITrackQuestionChanges2, ZALDETIA.CommonLibrary.ProductGroups.ProductGroupInterface, IProductDefinition
 	{
+        // A windowset is a product definition too (IDataAccess.IsActionCodeActive takes it as one): its ids are its enums' numbers.
+        public int ProductTypeID { get { return (int)ProductType; } }
+        public int BaseProductTypeID { get { return (int)BaseProductType; } }
+        public int ShapeID { get { return (int)Shape; } }
+        public int ProductConfigurationID { get { return (int)ProductConfiguration; } }
+
 		public abstract object Clone();
 		public abstract AWindowset Clone(Data.IDataAccess dataAccess);
 		public abstract string Moniker { get; set; }

@@ -18,9 +18,18 @@ namespace WeltaRia
             set { base[indexin] = value; }
         }
 
+        /// <summary>The PK libraries' name for the answer of that name.</summary>
+        public Answer ItemByName(string name) { return this[name]; }
+
         public new Answer this[string name]
         {
             get { return (Answer)GetValueForKey(name); }
+        }
+
+        /// <summary>The answer of a count or size, looked up by the number's text (the grille patterns' form).</summary>
+        public Answer this[double value]
+        {
+            get { return this[Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture)]; }
         }
 
         /// <summary>The answer with that ID; null when there is none.</summary>
@@ -37,6 +46,15 @@ namespace WeltaRia
         public void ShowAllAnswers()
         {
             foreach (Answer a in this) a.Visible = true;
+        }
+
+        /// <summary>Shows or hides the answer of that name, as the PK libraries' filtering rules call it; false and
+        /// nothing changed when the list holds no such answer (GrilleAppList.SetVisible's form).</summary>
+        public bool SetVisible(bool visible, string name)
+        {
+            Answer answer = this[name];
+            if (answer != null) answer.Visible = visible;
+            return answer != null;
         }
 
         public void HideAllAnswers()

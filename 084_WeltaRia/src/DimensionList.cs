@@ -42,6 +42,43 @@ namespace WeltaRia
             }
         }
 
+        // The PK libraries' names for reading and setting a dimension by its backend name.
+        public Dimension ItemByName(string backendName) { return this[backendName]; }
+
+        public bool DimensionExists(string backendName) { return this[backendName] != null; }
+
+        /// <summary>The value of the dimension of that backend name; 0 when there is none.</summary>
+        public float GetDimensionValue(string backendName)
+        {
+            Dimension dimension = this[backendName];
+            return dimension == null ? 0 : dimension.Value;
+        }
+
+        /// <summary>The value of the dimension of that backend name; defaultValue when there is none.</summary>
+        public float GetDimensionValue(string backendName, float defaultValue)
+        {
+            Dimension dimension = this[backendName];
+            return dimension == null ? defaultValue : dimension.Value;
+        }
+
+        /// <summary>Sets the dimension of that backend name as answered by the user; false when there is none.</summary>
+        public bool SetDimensionValue(string backendName, float value)
+        {
+            Dimension dimension = this[backendName];
+            if (dimension == null) return false;
+            dimension.SetValueAndAnsweredBy(value, AnsweredBy.User);
+            return true;
+        }
+
+        /// <summary>Sets the dimension of that backend name as answered by answeredBy (the PK libraries' form); false when there is none.</summary>
+        public bool SetDimensionValue(string backendName, float value, AnsweredBy answeredBy)
+        {
+            Dimension dimension = this[backendName];
+            if (dimension == null) return false;
+            dimension.SetValueAndAnsweredBy(value, answeredBy);
+            return true;
+        }
+
         /// <summary>The first dimension of that measurement type, or null.</summary>
         /// <summary>The visible dimensions, in list order.</summary>
         public DimensionList VisibleDimensions

@@ -35,6 +35,11 @@ namespace WeltaRia
         public int DetailsDrawingsID { get; set; }
         /// <summary>The units the drawing shows, as written on the line item's drawing.</summary>
         public string WindowDisplayString { get; set; }
+        /// <summary>The section's own 3D model, when it shows one; the drawing logic draws the window's assigned image only
+        /// when the section holds neither a model nor an image.</summary>
+        public object TELDATORModel { get; set; }
+        /// <summary>The section's own picture, when it shows one.</summary>
+        public System.Drawing.Image Image { get; set; }
 
         /// <summary>The application's default drawing: DrawMe number 0, saved to the line item.</summary>
         public static DrawingSection GetApplicationDefault(string displayName, int displayOrder)

@@ -12,7 +12,7 @@ namespace WeltaRia
     /// and the grille data taken from its questions.
     /// </summary>
     [Serializable]
-    public class Glass : MarshalByRefObject
+    public partial class Glass : MarshalByRefObject
     {
         [NonSerialized] private ParadigmPlusAppConfig m_oAppConfig;
         [NonSerialized] private Dictionary<int, PrimeContainer> m_lPCs;
@@ -26,6 +26,12 @@ namespace WeltaRia
         public float DOStartX { get; set; }
         public float DOStartY { get; set; }
         public float DOHeight { get; set; }
+        public float DOWidth { get; set; }
+        /// <summary>The glass outline as drawn (the DO outline is DOSegments), and its shape.</summary>
+        public SegmentList GlassSegments { get; set; } = new SegmentList();
+        public WindowTypes GlassShape { get; set; }
+        /// <summary>The side the glass shape faces (the bill of materials PK library reads it with GlassShape).</summary>
+        public FacingTypes GlassFacing { get; set; }
         public SegmentList DOSegments { get; set; } = new SegmentList();
         public string DisplayName { get; set; }
         public bool DrawOrNot { get; set; } = true;

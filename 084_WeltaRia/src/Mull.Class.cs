@@ -30,6 +30,9 @@ namespace WeltaRia
             MullOrientation = orientation;
         }
 
+        /// <summary>The mull's advanced drawing parametric, as windows, windowsets and groups hold theirs.</summary>
+        public IDisposable ADP { get; set; }
+
         public Guid MullID { get; set; }
         public int WSID { get; set; }
         public string DisplayName { get; set; } = string.Empty;
@@ -225,6 +228,11 @@ namespace WeltaRia
         /// <summary>A sloped mull: its short and tall side, facing one way.</summary>
         public class Slope
         {
+            public Slope() { }
+
+            /// <summary>A slope of that tall and short side, facing that way (the sunroom posts make theirs so).</summary>
+            public Slope(float tallSide, float shortSide, FacingTypes facing) { TallSide = tallSide; ShortSide = shortSide; Facing = facing; }
+
             public FacingTypes Facing;
             public float ShortSide, TallSide;
         }

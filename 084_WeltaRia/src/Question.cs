@@ -21,7 +21,10 @@ namespace WeltaRia
     {
         Success,
         MeasurementTypeRequired,
-        MeasurementTypeInvalid
+        MeasurementTypeInvalid,
+        // Members the PK libraries name (appended).
+        PartialTakeoffDataSet = 4,
+        TakeoffDataCanNotBeSet = 5,
     }
 
     public enum BuildMoreQuestionDisplayType
@@ -90,7 +93,16 @@ namespace WeltaRia
         Right,
         Up,
         Down,
-        None = NotSpecified
+        None = NotSpecified,
+        // Members the PK libraries name (appended).
+        Bottom_To_Top = 7,
+        Horizontal90 = 8,
+        HorizontalOnly = 9,
+        Left_To_Right = 10,
+        Right_To_Left = 11,
+        Top_To_Bottom = 12,
+        Vertical90 = 13,
+        VerticalOnly = 14,
     }
 
     /// <summary>

@@ -98,6 +98,10 @@ namespace WeltaRia
         /// </summary>
         TooManyAvailableAnswersAdded = 170,
         TooManyAvailableAnswersRemoved = 171,
+        // Members the PK libraries name (appended).
+        EndX_Right_ShiftDown = 216,
+        EndY_Bottom_ShiftDown = 217,
+        StartY_Top_ShiftDown = 218,
     };
 
     /// <summary>

@@ -46,7 +46,7 @@ namespace ZALDETIA.LocalDataAccess
                 // The UPDATE has no WHERE clause, so it rewrites every row; the count only decides
                 // between updating every existing row and inserting the first one. With two rows
                 // present, both would receive the same four values.
-                if ((int)cmd.ExecuteScalar() > 0)
+                if (Convert.ToInt32(cmd.ExecuteScalar()) > 0)
                 {
                     strSQL = "UPDATE SystemPricingSettings SET " +
                         "MinMarkupPct = @MinPct, " +

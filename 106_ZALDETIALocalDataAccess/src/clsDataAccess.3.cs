@@ -12,7 +12,7 @@ using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.WebCommon;
 using PKBrandDependenciesList = ZALDETIA.AutoloaderLib.PKBrandDependenciesList;
 using PKBrandDependencies = ZALDETIA.AutoloaderLib.PKBrandDependencies;
-using static ZALDETIA.CommonLibrary.XmlUtilities;
+using static ZALDETIA.AutoloaderLib.XmlUtilities;
 
 namespace ZALDETIA.LocalDataAccess
 {

@@ -11,7 +11,7 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.MessageOfTheDay;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.StockUnitDataAccess;
-using static ZALDETIA.CommonLibrary.XmlUtilities;
+using static ZALDETIA.AutoloaderLib.XmlUtilities;
 
 
 namespace ZALDETIA.LocalDataAccess

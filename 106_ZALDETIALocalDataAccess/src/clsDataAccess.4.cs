@@ -585,8 +585,7 @@ namespace ZALDETIA.LocalDataAccess {
         }
 
         /// <summary>
-        /// Unlike the other members, this method does not take m_oLockObject, and its reader is
-        /// never explicitly closed before the connection is.
+        /// Unlike the other members, this method does not take m_oLockObject.
         /// </summary>
         public System.DateTime GetLastServerTimeStamp() {
 
@@ -620,6 +619,7 @@ namespace ZALDETIA.LocalDataAccess {
                     retVal = System.DateTime.ParseExact(clsEncrypt.DecryptFromString(objReader.GetString(0)).Replace('\0', ' ').Trim(), "yyyy-MM-dd HH:mm:ss", format);
                 }
             }
+            objReader.Close();
 
             CloseDBConnection(Conn);
 
@@ -682,6 +682,7 @@ namespace ZALDETIA.LocalDataAccess {
                         updateCommand.ExecuteNonQuery();
                     }
                 }
+                objReader.Close();
 
                 // Closes connections
                 CloseDBConnection(Conn);
@@ -819,7 +820,7 @@ namespace ZALDETIA.LocalDataAccess {
 
             // On Windows the Hidden attribute is added on every call, whether or not the file already
             // existed; Mono refuses the attribute on other systems, where a leading dot hides files.
-            if (Path.DirectorySeparatorChar == '\\')
+            if (Environment.OSVersion.Platform == PlatformID.Win32NT)
                 checkFile.Attributes = checkFile.Attributes | FileAttributes.Hidden;
         }
 

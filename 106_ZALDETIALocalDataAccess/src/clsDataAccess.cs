@@ -463,7 +463,7 @@ namespace ZALDETIA.LocalDataAccess
                 string password = string.Empty;
                 m_eDataProvider = CommonLibrary.DataProviderType.SQLite;
                 // From here on, dbDirectory holds the database file path, not the directory.
-                dbDirectory += @"\reporting.db3";
+                dbDirectory += @"\Reporting.db3";
                 if (File.Exists(infoFilePath))
                 {
                     try

@@ -4,6 +4,8 @@ namespace ZALDETIA.CommonLibrary
     public enum BomAssemblyTypes
     {
         None = 0,
-        Window = 1
+        Window = 1,
+        // Members the bill of materials PK library (110, 145, 182) names (appended).
+        ExteriorGrill = 2400, Grill
     }
 }

@@ -14,6 +14,8 @@ namespace ZALDETIA.CommonLibrary
         // appended for 078 MasterControlQoute (h078b)
         G1 = GroupOne,
         G2 = GroupTwo,
+        // Named by 087 (the invoice XML creator) (appended).
+        Two = GroupTwo
 };
 
 	/// <summary>

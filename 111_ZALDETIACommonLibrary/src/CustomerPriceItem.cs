@@ -130,7 +130,9 @@ namespace ZALDETIA.CommonLibrary
             Amount = 1,
             Multiplier = 2,
             UpgradeItem = 3,
-            AdditionalUnits = 4
+            AdditionalUnits = 4,
+            // Named by 087 (the invoice XML creator) (appended).
+            SupplementaryDiscount = 5
         }
 
         /// <summary>

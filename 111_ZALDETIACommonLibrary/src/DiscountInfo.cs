@@ -17,7 +17,9 @@ namespace ZALDETIA.CommonLibrary
             Promotion,
             Quote,
             PromotionDiscount = Promotion,
-            ClientShipping = ClientShip
+            ClientShipping = ClientShip,
+            // Members the PK libraries name (appended).
+            DefaultDiscounts = 5, TargetedDiscounts
         }
 
         public DiscountInfo()

@@ -177,7 +177,9 @@ namespace ZALDETIA.CommonLibrary
         AlwaysTBD = 5,
         Off,
         On,
-        ToolOrderOnly
+        ToolOrderOnly,
+        // Named by 087 (the invoice XML creator) (appended).
+        NoTBD = None, always = AlwaysTBD, All = CustomerDealerManufacturer, later = DisplayAsTBD
     }
 
     /// <summary>
@@ -253,6 +255,16 @@ namespace ZALDETIA.CommonLibrary
         Unknown = 75,
         // Named by 269 (PK testing: sizing grids).
         HardStopIgnorableAccessory = 76,
+        // Members the PK libraries name (appended).
+        Zone = 77,
+        // Members the PK libraries name (appended).
+        Ignored = 123,
+        NewLevel = 124,
+        SameLevel = 125,
+        // Named by the line configurators (139, 225, 254).
+        NonStop = None, PriceStop = 126, StopBeforeAndAfter = 127,
+        // Named by 138.
+        estNoStop = None
     }
 
     public enum TransactionStatuses
@@ -271,7 +283,9 @@ namespace ZALDETIA.CommonLibrary
         Refunded,
         Complete = Processed,
         Hold = 10,
-        Normal = 11
+        Normal = 11,
+        // Named by 087 (the invoice XML creator) (appended).
+        Pending = Incomplete
     }
 
     /// <summary>
@@ -349,7 +363,9 @@ namespace ZALDETIA.CommonLibrary
     public enum UnitOfMeasurement
     {
         none,
-        inch
+        inch,
+        // Named by 107.
+        Inches = inch
     }
 
     /// <summary>
@@ -391,6 +407,8 @@ namespace ZALDETIA.CommonLibrary
         Retail = 23,
         // appended for 078 MasterControlQoute (h078b)
         ZALDETIAUser = 24,
+        // Named by 091 (the XML EDI import) (appended).
+        QuickQuote = 25
     }
 
     public enum UserInfoTabEnum
@@ -543,6 +561,10 @@ namespace ZALDETIA.CommonLibrary
         CultureNotImplemented,
         NoAction = 3,
         UNKNOWN,
+        // Named by 138.
+        NoError = Success,
+        // Named by 107.
+        Ok = Success
     }
 
     public enum TranslationTables
@@ -629,11 +651,6 @@ namespace ZALDETIA.CommonLibrary
         Client,
         Site,
         UnitType,
-        General = TouchTimes,
-        Service = TouchTimeServices,
-        Component = TouchTimeComponents,
-        Problem = TouchTimeProblems,
-        List = TouchTimeComponents, Labor = TouchTimeServices,
         // Members the business logic names (appended).
         Components = 10,
         Problems = 11,

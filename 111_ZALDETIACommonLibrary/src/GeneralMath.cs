@@ -28,7 +28,19 @@ namespace ZALDETIA.CommonLibrary
 			/// </summary>
 			Up,
 			// 070's name for Down.
-			RoundDown = Down
+			RoundDown = Down,
+			// The grille patterns' name for Up.
+			RoundUp = Up,
+			// The PK libraries' names for rounding to the nearest (appended).
+			Closest = Nearest, Normal = Nearest,
+		    // Members the PK libraries name (appended).
+		    rdDown = 8,
+		    rdNearest = 9,
+		    rdUp = 10,
+		    // Named by 087 (the invoice XML creator) (appended).
+		    RoundNearest = Nearest,
+            // Named by 107.
+            Round = Nearest
 		}
 
 		/// <summary>
@@ -399,7 +411,7 @@ namespace ZALDETIA.CommonLibrary
         /// Rounds to the tolerance, then builds text such as "2 3/8"; an exact whole number returns
         /// just "2", and a value below one returns just the fraction, e.g. "3/8".
         /// </summary>
-        public static string ConvertDecimalToFraction(float Decimal, float Tolerance, RoundDirection rounding)
+        public static string ConvertDecimalToFraction(float Decimal, float Tolerance, RoundDirection rounding = RoundDirection.Nearest)
         {
             // Floats are used throughout: mixing float and double conversions could make the split after the decimal place
             // come out short by .000XX, most often with values such as 144.00001.

@@ -29,6 +29,26 @@ namespace ZALDETIA.CommonLibrary
             return GetHashCode(data);
         }
 
+        /// <summary>
+        /// A copy of the image at the given size; keepAspectRatio fits it inside that size instead (the XML import's line images).
+        /// </summary>
+        public static Image ResizeImage(Image image, int width, int height, bool keepAspectRatio)
+        {
+            if (keepAspectRatio)
+            {
+                float scale = Math.Min((float)width / image.Width, (float)height / image.Height);
+                width = Math.Max(1, (int)(image.Width * scale));
+                height = Math.Max(1, (int)(image.Height * scale));
+            }
+            return new Bitmap(image, width, height);
+        }
+
+        /// <summary>The same on white (the invoice's line images).</summary>
+        public static Bitmap CreateFixedSizeImage(Image image, int width, int height)
+        {
+            return CreateFixedSizeImage(image, width, height, Color.White);
+        }
+
         public static Bitmap CreateFixedSizeImage(Image image, int width, int height, Color backColor)
         {
             Bitmap result = new Bitmap(width, height);

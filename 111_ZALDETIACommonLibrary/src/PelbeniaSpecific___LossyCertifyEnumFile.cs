@@ -487,7 +487,9 @@ namespace ZALDETIA.CommonLibrary
 		/// <summary>
 		/// This line has had its options extracted to an options Dataset in the DataManager
 		/// </summary>
-		Extracted
+		Extracted,
+		// the name the line item options extract gives a line still to extract (appended)
+		NotStarted = NotExtracted
 	}
 
 	public enum LineItemPriceCategory
@@ -647,6 +649,26 @@ namespace ZALDETIA.CommonLibrary
 	    // appended for 078 MasterControlQoute (h078b)
 	    English = Imperial,
 	    Inches = ImperialInches,
+		// Members the PK libraries name (appended).
+		Decimal = 111,
+	    // Members the PK libraries name (appended).
+	    DecimalFoot = 134,
+	    DecimalInch = 135,
+	    Decimal_CentiMeters = 136,
+	    Decimal_Feet = 137,
+	    Decimal_Feet_Inches = 138,
+	    Feet = 139,
+	    Fraction = 140,
+	    Fractional_Feet_Inches = 141,
+	    ManufacturerTypeMetric = 142,
+	    MetricCentimeter = 143,
+	    Milimeter = 144,
+	    Millimeters = 145,
+	    eInches = 146,
+	    mtFeetInches = 147,
+	    mtMillimeters = 148,
+		// Named by 139 (ProductConfigurator360's backend measurement).
+		Exact = 149,
 	}
 
 	public enum MeasurementTypesFractionTolerance
@@ -658,7 +680,10 @@ namespace ZALDETIA.CommonLibrary
 		Eighth = Eight,
 		Sixteenth = Sixteen,
 		ThIrtySecond = ThirtyTwo,
-		SixtyFourth = SixtyFour
+		SixtyFourth = SixtyFour,
+		// Named by 225 (the manual line form).
+		Thirtysecond = ThirtyTwo,
+		Sixtyfourth = SixtyFour,
 	}
 
 	public enum MessageEncodingType
@@ -1049,7 +1074,9 @@ namespace ZALDETIA.CommonLibrary
 		/// <summary>
 		/// N1 is new structure with last updated by and time, N2 to N6 plain text
 		/// </summary>
-		PlainTextWithLastUpdated = 3
+		PlainTextWithLastUpdated = 3,
+		// Named by 087 (the invoice XML creator) (appended).
+		Version3 = PlainTextWithLastUpdated
 	}
 
 	public enum NoteTypes
@@ -1563,6 +1590,8 @@ namespace ZALDETIA.CommonLibrary
 		Customer = 8,
 		// Named by 070 (LineItemInfo: a reason code discount).
 		Discuda = 9,
+		// The PK libraries' name for no override (appended).
+		None = Unknown
 	}
 
 	public enum PricingDisplayLocations
@@ -1739,7 +1768,9 @@ namespace ZALDETIA.CommonLibrary
 		InternalOnly,
 	    // Members the business logic names (appended).
 	    General = 2,
-	    Internal = 3
+	    Internal = 3,
+	    // Named by 087 (the invoice XML creator) (appended).
+	    Dealership = 4
 	}
 
 	public enum QuoteAttachmentSource
@@ -1886,7 +1917,11 @@ namespace ZALDETIA.CommonLibrary
 	{
 		NoChange,
 		Yes,
-		No
+		No,
+		// Named by the line configurators (021, 138).
+		None = NoChange, NoChanges = NoChange,
+		// Named by 107 (the user decides: no forced change).
+		UserChoice = NoChange
 	}
 
 	public enum QuoteTabs
@@ -2166,7 +2201,9 @@ namespace ZALDETIA.CommonLibrary
 		/// <summary>
 		/// also known as Horizontal Length
 		/// </summary>
-		LinealFoot
+		LinealFoot,
+		// Named by 107 (a length rounded to whole feet).
+		FeetWhole = 3
 	}
 
 	public enum SQLEditTypes

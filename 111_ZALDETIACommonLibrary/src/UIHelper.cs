@@ -300,5 +300,11 @@ namespace ZALDETIA.CommonLibrary
             foreach (System.Diagnostics.Process process in System.Diagnostics.Process.GetProcessesByName(TouchKeyboardProgram))
                 process.Kill();
         }
+
+        /// <summary>Makes the window handle the owner of a WPF window (031's part selector dialogs).</summary>
+        public static void SetWPFWindowWithParentHandle(System.Windows.Window window, IntPtr parentHandle)
+        {
+            new System.Windows.Interop.WindowInteropHelper(window).Owner = parentHandle;
+        }
     }
 }

@@ -43,6 +43,12 @@ namespace ZALDETIA.CommonLibrary
         // Named by 009 (WeltaRia.ClientApplication).
         BrandsPopUpAndSizing = 63,
         // Named by 269 (PK testing).
-        PriceRequest = 64, Test = 65, WEBPLUSCONNECT = 66
+        PriceRequest = 64, Test = 65, WEBPLUSCONNECT = 66,
+        // Members the PK libraries name (appended).
+        MultiFamily = 103,
+        OrderConfigurator = 104,
+        PrimusWindow = 105,
+        Summary = 106,
+        TOHB4B = 107,
     }
 }

@@ -225,20 +225,20 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			string sCommand = null;
 			switch (eContext)
 			{
-				case TouchTimesContext.General:
+				case TouchTimesContext.TouchTimes:
 					// TouchTime relationship records need to be deleted first
 					DeleteTouchTimeRelationships(0, 0, 0, ID);
 					sCommand = "DeleteTouchTime";
 					break;
-				case TouchTimesContext.Service:
+				case TouchTimesContext.TouchTimeServices:
 					DeleteTouchTimeRelationships(0, ID, 0, 0);
 					sCommand = "DeleteTouchTimeService";
 					break;
-				case TouchTimesContext.Component:
+				case TouchTimesContext.TouchTimeComponents:
 					DeleteTouchTimeRelationships(ID, 0, 0, 0);
 					sCommand = "DeleteTouchTimeComponent";
 					break;
-				case TouchTimesContext.Problem:
+				case TouchTimesContext.TouchTimeProblems:
 					DeleteTouchTimeRelationships(0, 0, ID, 0);
 					sCommand = "DeleteTouchTimeProblem";
 					break;
@@ -277,13 +277,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				string sCommand = null;
 				switch (eContext)
 				{
-					case TouchTimesContext.Service:
+					case TouchTimesContext.TouchTimeServices:
 						sCommand = "GetTouchTimeService";
 						break;
-					case TouchTimesContext.Component:
+					case TouchTimesContext.TouchTimeComponents:
 						sCommand = "GetTouchTimeComponent";
 						break;
-					case TouchTimesContext.Problem:
+					case TouchTimesContext.TouchTimeProblems:
 						sCommand = "GetTouchTimeProblem";
 						break;
 				}
@@ -359,13 +359,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				string sCommand = null;
 				switch (eContext)
 				{
-					case TouchTimesContext.Service:
+					case TouchTimesContext.TouchTimeServices:
 						sCommand = "GetAllTouchTimeServices";
 						break;
-					case TouchTimesContext.Component:
+					case TouchTimesContext.TouchTimeComponents:
 						sCommand = "GetAllTouchTimeComponents";
 						break;
-					case TouchTimesContext.Problem:
+					case TouchTimesContext.TouchTimeProblems:
 						sCommand = "GetAllTouchTimeProblems";
 						break;
 				}
@@ -428,13 +428,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				string sCommand = null;
 				switch (eContext)
 				{
-					case TouchTimesContext.Service:
+					case TouchTimesContext.TouchTimeServices:
 						sCommand = "AddEditTouchTimeService";
 						break;
-					case TouchTimesContext.Component:
+					case TouchTimesContext.TouchTimeComponents:
 						sCommand = "AddEditTouchTimeComponent";
 						break;
-					case TouchTimesContext.Problem:
+					case TouchTimesContext.TouchTimeProblems:
 						sCommand = "AddEditTouchTimeProblem";
 						break;
 				}
@@ -475,17 +475,17 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			bool bInUse = false;
 			switch (eContext)
 			{
-				case TouchTimesContext.Service:
+				case TouchTimesContext.TouchTimeServices:
 					// TouchTimeRelationship table stores ComponentID, ServiceID, ProblemID, and TouchTimeID
 					bInUse = TouchTimeDataInUse(0, ID, 0);
 					break;
-				case TouchTimesContext.Component:
+				case TouchTimesContext.TouchTimeComponents:
 					bInUse = TouchTimeDataInUse(ID, 0, 0);
 					break;
-				case TouchTimesContext.Problem:
+				case TouchTimesContext.TouchTimeProblems:
 					bInUse = TouchTimeDataInUse(0, 0, ID);
 					break;
-				case TouchTimesContext.General:
+				case TouchTimesContext.TouchTimes:
 					// For General, the touch time counts as in use if any of its relationship
 					// combinations still has assigned data. The loop checks bInUse at the top, so
 					// it stops after the first hit.

@@ -81,7 +81,7 @@ namespace ZALDETIA.AutoloaderLib
             return flag;
         }
 
-        public static void WriteNodeValueAttr(XmlWriter Writer, string ElementName, string Value, bool SkipNullEmpty)
+        public static void WriteNodeValueAttr(XmlWriter Writer, string ElementName, string Value, bool SkipNullEmpty = false)
         {
             if (!SkipNullEmpty || !string.IsNullOrEmpty(Value))
             {
@@ -95,7 +95,7 @@ namespace ZALDETIA.AutoloaderLib
             }
         }
 
-        public static void WriteNodeValueAttr(XmlWriter Writer, string ElementName, int Value, bool SkipZero)
+        public static void WriteNodeValueAttr(XmlWriter Writer, string ElementName, int Value, bool SkipZero = false)
         {
             if (!SkipZero || (Value != 0))
             {
@@ -105,7 +105,7 @@ namespace ZALDETIA.AutoloaderLib
             }
         }
 
-        public static string GetAttrValue(XmlNode Node, int Index)
+        public static string GetAttrValue(XmlNode Node, int Index = 0)
         {
             XmlNamedNodeMap attributes = Node.Attributes;
             if (attributes.Count <= Index)

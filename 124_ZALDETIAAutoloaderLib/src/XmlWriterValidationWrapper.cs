@@ -7,7 +7,7 @@ namespace ZALDETIA.AutoloaderLib
     public class XmlWriterValidationWrapper
     {
         private XmlWriter m_oInnerWriter;
-        private Regex m_oControlChars = new Regex(@"[\x0000-\x0008\x000B-\x000C\x000E-\x00191F\x0022\x0026-\x002A\x002C-\x002F\x005C\x003A-\x0040\x007B-\x007F]", RegexOptions.Compiled);
+        private Regex m_oControlChars = new Regex(@"[\u0000-\u0008\u000B-\u000C\u000E-\u001F]", RegexOptions.Compiled);
 
         public XmlWriterValidationWrapper(XmlWriter writer)
         {

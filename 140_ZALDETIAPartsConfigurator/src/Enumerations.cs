@@ -17,7 +17,9 @@ namespace ZALDETIA.PartsConfigurator
         /// THe part is a custom part created by the user
         /// </summary>
         Custom,
-        Stocked = Stock
+        Stocked = Stock,
+        // Named by 128 (the extended search).
+        StockParts = Stock, PartsDatabase = NonStock
     }
 
     /// <summary>
@@ -46,7 +48,9 @@ namespace ZALDETIA.PartsConfigurator
         /// </summary>
         Spacer,
         Root = PartBrowserRoot,
-        Node = Normal
+        Node = Normal,
+        // Named by 128 (the parts tree control).
+        PartsBrowser = PartBrowserRoot, CustomPart = Custom
     }
 
     /// <summary>
@@ -66,6 +70,8 @@ namespace ZALDETIA.PartsConfigurator
         /// Choose this option and the calculated cut length price based on user input and the formula will be displayed.
         /// </summary>
         Calculated,
+        // Named by 128 (the parts tree form).
+        Normal = Formula, Precise = Calculated
     }
 
     /// <summary>
@@ -84,7 +90,9 @@ namespace ZALDETIA.PartsConfigurator
         NonStockOnly = NonStock,
         StockAndNonStock = Both,
         ClientsOnlyShowStockItems = Stock,
-        ClientsOnlyShowNonStockItems = NonStock
+        ClientsOnlyShowNonStockItems = NonStock,
+        // Named by 128 (the extended search).
+        ExcludeStock = NonStock, OnlyStock = Stock
     }
 
     /// <summary>
@@ -130,6 +138,8 @@ namespace ZALDETIA.PartsConfigurator
         /// Tree browsing without the spacer nodes (Type = 0); the data access restricts the tree for it.
         /// </summary>
         ActionCenter,
-        ElectricalComponent = ActionCenter
+        ElectricalComponent = ActionCenter,
+        // Named by 128 (the parts tree form).
+        InventorySelectionTool = 3, ProductCatalog = 4
     }
 }

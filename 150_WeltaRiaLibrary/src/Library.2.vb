@@ -210,9 +210,9 @@ Partial Public Class Library
             ' This number has no constant and maps straight to the unit test class.
             Case 250
                 ClassName = PKLib_UnitTestingLibraryClassName
-            ' This number maps to a shared functions class, whose name appears only here.
-            Case 200
-                ClassName = "CS_SharedFunctions"
+            ' The custom shared functions library (035's CSSharedFunctions).
+            Case PKLib_CustomSharedFunctionsLibraryID
+                ClassName = PKLib_CustomSharedFunctionsLibraryClassName
             Case Else
                 runFunc = False
         End Select

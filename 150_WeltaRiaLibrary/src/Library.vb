@@ -11,7 +11,7 @@ Public Partial Class Library
 	'DO NOT CHANGE THESE NUMBERS!
 	Private Const PKLib_CustomSharedFunctionsLibraryID As Integer = 200
 	Private Const PKLib_CustomSharedFunctionsLibraryName As String = "CS_SharedFunctions"
-	Private Const PKLib_CustomSharedFunctionsLibraryClassName As String = "CS_SharedFunctions"
+	Private Const PKLib_CustomSharedFunctionsLibraryClassName As String = "CSSharedFunctions"
 
 	' Setup Tab Logic
 	Private Const PKLib_InitialSetupLibraryID As Integer = 205

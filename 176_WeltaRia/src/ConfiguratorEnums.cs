@@ -10,7 +10,12 @@ namespace WeltaRia
         PKTesting = 6,
         // Named by 214 (centralized product filter rules: the rules list and the rule editor).
         WCFLocking = 7,
-        Constraints = 8 }
+        Constraints = 8,
+        // Named by 091 (the XML EDI import) (appended).
+        LocalConfigurationPackage = 9,
+        // Named by 107 (NonConfiguredParts).
+        LocalData = Local, RemoteData = Remote, TestMode = 10
+ }
 
     /// <summary>
     /// Normal is 0 and is the default when no code has been set.
@@ -21,6 +26,10 @@ namespace WeltaRia
         // Members the business logic names (appended).
         CompletedNormally = 8,
         EndedAfterException = 9,
-        UserCanceledSession = 10
+        UserCanceledSession = 10,
+        // Named by the line configurators (021, 138).
+        Success = Normal, NoError = Normal,
+        // Named by 107.
+        ok = Normal
 }
 }

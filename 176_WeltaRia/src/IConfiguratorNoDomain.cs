@@ -373,7 +373,9 @@ namespace WeltaRia
     /// <summary>
     /// Underlying values are fixed explicitly, so stored or passed numbers keep their meaning.
     /// </summary>
-    public enum LocalDataAccessTypes { Access = 0, CodeBase = 1, SQLite = 2 }
+    public enum LocalDataAccessTypes { Access = 0, CodeBase = 1, SQLite = 2,
+        // Named by the line configurators (021: its default; 138: SQL CE; 107).
+        eDALDefault = Access, SqlCe = 3, Data = 4 }
 
     /// <summary>
     /// Setters that pass live quote, application and programming-point objects.

@@ -346,19 +346,19 @@ namespace ResourceScheduling
                     {
                         switch (header)
                         {
-                            case TouchTimesContext.Component:
+                            case TouchTimesContext.TouchTimeComponents:
                                 iColIndex = dgvTouchTimes.Columns.Add(DataGridViewHelper.MakeComboBoxLookupColumn("Component", m_lstComponents, "Name", "ByteID", "TouchTimeComponentID"));
                                 m_oColComponent = dgvTouchTimes.Columns[iColIndex];
                                 dgvTouchTimes.Columns[iColIndex].MinimumWidth = 100;
                                 dgvTouchTimes.Columns[iColIndex].AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
                                 break;
-                            case TouchTimesContext.Problem:
+                            case TouchTimesContext.TouchTimeProblems:
                                 iColIndex = dgvTouchTimes.Columns.Add(DataGridViewHelper.MakeComboBoxLookupColumn("Problem", m_lstProblems, "Name", "ByteID", "TouchTimeProblemID"));
                                 m_oColProblem = dgvTouchTimes.Columns[iColIndex];
                                 dgvTouchTimes.Columns[iColIndex].MinimumWidth = 100;
                                 dgvTouchTimes.Columns[iColIndex].AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill;
                                 break;
-                            case TouchTimesContext.Service:
+                            case TouchTimesContext.TouchTimeServices:
                                 iColIndex = dgvTouchTimes.Columns.Add(DataGridViewHelper.MakeComboBoxLookupColumn("Service", m_lstServices, "Name", "ByteID", "TouchTimeServiceID"));
                                 m_oColService = dgvTouchTimes.Columns[iColIndex];
                                 dgvTouchTimes.Columns[iColIndex].MinimumWidth = 100;

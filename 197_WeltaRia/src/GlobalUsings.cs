@@ -4,3 +4,5 @@ global using CommonLibrary = global::ZALDETIA.CommonLibrary;
 global using Controls = global::DorroTo;
 // ParadigmPlus is the model's old root namespace (ParadigmPlus.AnsweredBy = WeltaRia.AnsweredBy).
 global using ParadigmPlus = global::WeltaRia;
+// The XML helpers are the autoloader library's (124).
+global using XmlUtilities = global::ZALDETIA.AutoloaderLib.XmlUtilities;

@@ -124,7 +124,12 @@ namespace WeltaRia
         FormulaGroupLimitationFoundValue,
         // Members the business logic names (appended).
         BrandInfo = 100,
-        Description = 101
+        Description = 101,
+        // Members the PK libraries name (appended).
+        StandardPkLibraryStrings = 206,
+        // Members the PK libraries name (appended).
+        HierarchyNodes = 313,
+        STTRN = 314,
     } 
     #endregion
 }

@@ -137,19 +137,19 @@ namespace WeltaRia
                         switch (n.Name)
                         {
                             case "PKProductTypeID":
-                                this.PKProductTypeID = int.Parse(CommonLibrary.XmlUtilities.GetAttrValue(n));
+                                this.PKProductTypeID = int.Parse(XmlUtilities.GetAttrValue(n));
                                 break;
                             case "BasePKProductTypeID":
-                                this.BasePKProductTypeID = int.Parse(CommonLibrary.XmlUtilities.GetAttrValue(n));
+                                this.BasePKProductTypeID = int.Parse(XmlUtilities.GetAttrValue(n));
                                 break;
                             case "ShapeID":
-                                this.ShapeID = int.Parse(CommonLibrary.XmlUtilities.GetAttrValue(n));
+                                this.ShapeID = int.Parse(XmlUtilities.GetAttrValue(n));
                                 break;
                             case "ProductConfigurationID":
-                                this.ProductConfigurationID = int.Parse(CommonLibrary.XmlUtilities.GetAttrValue(n));
+                                this.ProductConfigurationID = int.Parse(XmlUtilities.GetAttrValue(n));
                                 break;
                             case "ShapeIsExclusion":
-                                this.ShapeIsExclusion = bool.Parse(CommonLibrary.XmlUtilities.GetAttrValue(n));
+                                this.ShapeIsExclusion = bool.Parse(XmlUtilities.GetAttrValue(n));
                                 break;
                             default:
                                 break;

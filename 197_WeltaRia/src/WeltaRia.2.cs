@@ -199,7 +199,7 @@ namespace WeltaRia
         /// merged, and null entries are skipped. Capacity comes from the array length, so it may
         /// exceed Count.
         /// </summary>
-        public void SetSourceWindowQuestions(Question[] sources)
+        public void SetSourceWindowQuestions(params Question[] sources)
         {
             if (sources != null)
             {

@@ -782,14 +782,14 @@ namespace WeltaRia.Data
         /// lookups. Instead, you should replace all uses of this method with calls to PerformPriceLookup. See the comments in
         /// PerformPriceLookup for more information.
         /// </summary>
-        float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, ref PricingReturnCodes ReturnCode);
+        float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, [System.Runtime.InteropServices.Optional] ref PricingReturnCodes ReturnCode);
 
         /// <summary>
         /// NOTE: You should not call this method to perform price lookups and replace calculations based on prices with formulas and table
         /// lookups. Instead, you should replace all uses of this method with calls to PerformPriceLookup. See the comments in
         /// PerformPriceLookup for more information.
         /// </summary>
-        float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, ref PricingReturnCodes ReturnCode, int priceBook);
+        float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, [System.Runtime.InteropServices.Optional] ref PricingReturnCodes ReturnCode, int priceBook);
 
         /// <summary>
         /// PKLookup Dim Pricing
@@ -805,82 +805,21 @@ namespace WeltaRia.Data
         /// <remarks>
         /// All overloads of this function handle both API and QA as data sources, based on clients configuration.<br/>
         /// </remarks>
-        float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, ref PricingReturnCodes ReturnCode, int priceBook, string bizSegment);
+        float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, [System.Runtime.InteropServices.Optional] ref PricingReturnCodes ReturnCode, int priceBook, string bizSegment);
 
         /// <summary>
         /// NOTE: You should not call this method to perform price lookups and replace calculations based on prices with formulas and table
         /// lookups. Instead, you should replace all uses of this method with calls to PerformPriceLookup. See the comments in
         /// PerformPriceLookup for more information.
         /// </summary>
-        float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, ref PricingReturnCodes ReturnCode, RoundFirst roundFirst);
+        float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, [System.Runtime.InteropServices.Optional] ref PricingReturnCodes ReturnCode, RoundFirst roundFirst);
 
         /// <summary>
         /// NOTE: You should not call this method to perform price lookups and replace calculations based on prices with formulas and table
         /// lookups. Instead, you should replace all uses of this method with calls to PerformPriceLookup. See the comments in
         /// PerformPriceLookup for more information.
         /// </summary>
-        float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, ref PricingReturnCodes ReturnCode, RoundFirst roundFirst, int priceBook);
-
-        /// <summary>
-        /// PKLookup Dim Pricing
-        /// </summary>
-        /// <param name="PriceCode">Parameter name used to find the price of this object</param>
-        /// <param name="PriceGroup">Group of the parameter for looking up pricing</param>
-        /// <param name="Width">Lookup width of the object to find the price of</param>
-        /// <param name="Height">Lookup height of the object to find the price of</param>
-        /// <param name="ReturnCode">Parameter updated by the lookup to return any lookup code information that occurs within the lookup</param>
-        /// <param name="roundFirst">Flag on whether to round first before pricing lookup. Use Escutcheon</param>
-        /// <param name="priceBook">Price book to use for the lookup, specify 0 to use the window's currently selected price book</param>
-        /// <param name="bizSegment">Business segment to use for the lookup, configuration when the user configured the unit</param>
-        /// <returns>Price of the given parameter setup in FENMERO</returns>
-        /// <remarks>
-        /// All overloads of this function handle both API and QA as data sources, based on clients configuration.<br/>
-        /// </remarks>
-        float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, ref PricingReturnCodes ReturnCode, RoundFirst roundFirst, int priceBook, string bizSegment);
-
-        /// <summary>
-        /// NOTE: You should not call this method to perform price lookups and replace calculations based on prices with formulas and table
-        /// lookups. Instead, you should replace all uses of this method with calls to PerformPriceLookup. See the comments in
-        /// PerformPriceLookup for more information.
-        /// </summary>
-        float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, ref PricingReturnCodes ReturnCode);
-
-        /// <summary>
-        /// NOTE: You should not call this method to perform price lookups and replace calculations based on prices with formulas and table
-        /// lookups. Instead, you should replace all uses of this method with calls to PerformPriceLookup. See the comments in
-        /// PerformPriceLookup for more information.
-        /// </summary>
-        float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, ref PricingReturnCodes ReturnCode, int priceBook);
-
-        /// <summary>
-        /// PKLookup Dim Pricing
-        /// </summary>
-        /// <param name="PriceCode">Parameter name used to find the price of this object</param>
-        /// <param name="PriceGroup">Group of the parameter for looking up pricing</param>
-        /// <param name="Width">Lookup width of the object to find the price of</param>
-        /// <param name="Height">Lookup height of the object to find the price of</param>
-        /// <param name="ReturnCode">Parameter updated by the lookup to return any lookup code information that occurs within the lookup</param>
-        /// <param name="priceBook">Price book to use for the lookup, specify 0 to use the window's currently selected price book</param>
-        /// <param name="bizSegment">Business segment to use for the lookup, configuration when the user configured the unit</param>
-        /// <returns>Price of the given parameter setup in FENMERO</returns>
-        /// <remarks>
-        /// All overloads of this function handle both API and QA as data sources, based on clients configuration.<br/>
-        /// </remarks>
-        float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, ref PricingReturnCodes ReturnCode, int priceBook, string bizSegment);
-
-        /// <summary>
-        /// NOTE: You should not call this method to perform price lookups and replace calculations based on prices with formulas and table
-        /// lookups. Instead, you should replace all uses of this method with calls to PerformPriceLookup. See the comments in
-        /// PerformPriceLookup for more information.
-        /// </summary>
-        float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, ref PricingReturnCodes ReturnCode, RoundFirst roundFirst);
-
-        /// <summary>
-        /// NOTE: You should not call this method to perform price lookups and replace calculations based on prices with formulas and table
-        /// lookups. Instead, you should replace all uses of this method with calls to PerformPriceLookup. See the comments in
-        /// PerformPriceLookup for more information.
-        /// </summary>
-        float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, ref PricingReturnCodes ReturnCode, RoundFirst roundFirst, int priceBook);
+        float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, [System.Runtime.InteropServices.Optional] ref PricingReturnCodes ReturnCode, RoundFirst roundFirst, int priceBook);
 
         /// <summary>
         /// PKLookup Dim Pricing
@@ -897,7 +836,68 @@ namespace WeltaRia.Data
         /// <remarks>
         /// All overloads of this function handle both API and QA as data sources, based on clients configuration.<br/>
         /// </remarks>
-        float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, ref PricingReturnCodes ReturnCode, RoundFirst roundFirst, int priceBook, string bizSegment);
+        float LookupPricingDim(string PriceCode, string PriceGroup, float Width, float Height, [System.Runtime.InteropServices.Optional] ref PricingReturnCodes ReturnCode, RoundFirst roundFirst, int priceBook, string bizSegment);
+
+        /// <summary>
+        /// NOTE: You should not call this method to perform price lookups and replace calculations based on prices with formulas and table
+        /// lookups. Instead, you should replace all uses of this method with calls to PerformPriceLookup. See the comments in
+        /// PerformPriceLookup for more information.
+        /// </summary>
+        float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, [System.Runtime.InteropServices.Optional] ref PricingReturnCodes ReturnCode);
+
+        /// <summary>
+        /// NOTE: You should not call this method to perform price lookups and replace calculations based on prices with formulas and table
+        /// lookups. Instead, you should replace all uses of this method with calls to PerformPriceLookup. See the comments in
+        /// PerformPriceLookup for more information.
+        /// </summary>
+        float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, [System.Runtime.InteropServices.Optional] ref PricingReturnCodes ReturnCode, int priceBook);
+
+        /// <summary>
+        /// PKLookup Dim Pricing
+        /// </summary>
+        /// <param name="PriceCode">Parameter name used to find the price of this object</param>
+        /// <param name="PriceGroup">Group of the parameter for looking up pricing</param>
+        /// <param name="Width">Lookup width of the object to find the price of</param>
+        /// <param name="Height">Lookup height of the object to find the price of</param>
+        /// <param name="ReturnCode">Parameter updated by the lookup to return any lookup code information that occurs within the lookup</param>
+        /// <param name="priceBook">Price book to use for the lookup, specify 0 to use the window's currently selected price book</param>
+        /// <param name="bizSegment">Business segment to use for the lookup, configuration when the user configured the unit</param>
+        /// <returns>Price of the given parameter setup in FENMERO</returns>
+        /// <remarks>
+        /// All overloads of this function handle both API and QA as data sources, based on clients configuration.<br/>
+        /// </remarks>
+        float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, [System.Runtime.InteropServices.Optional] ref PricingReturnCodes ReturnCode, int priceBook, string bizSegment);
+
+        /// <summary>
+        /// NOTE: You should not call this method to perform price lookups and replace calculations based on prices with formulas and table
+        /// lookups. Instead, you should replace all uses of this method with calls to PerformPriceLookup. See the comments in
+        /// PerformPriceLookup for more information.
+        /// </summary>
+        float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, [System.Runtime.InteropServices.Optional] ref PricingReturnCodes ReturnCode, RoundFirst roundFirst);
+
+        /// <summary>
+        /// NOTE: You should not call this method to perform price lookups and replace calculations based on prices with formulas and table
+        /// lookups. Instead, you should replace all uses of this method with calls to PerformPriceLookup. See the comments in
+        /// PerformPriceLookup for more information.
+        /// </summary>
+        float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, [System.Runtime.InteropServices.Optional] ref PricingReturnCodes ReturnCode, RoundFirst roundFirst, int priceBook);
+
+        /// <summary>
+        /// PKLookup Dim Pricing
+        /// </summary>
+        /// <param name="PriceCode">Parameter name used to find the price of this object</param>
+        /// <param name="PriceGroup">Group of the parameter for looking up pricing</param>
+        /// <param name="Width">Lookup width of the object to find the price of</param>
+        /// <param name="Height">Lookup height of the object to find the price of</param>
+        /// <param name="ReturnCode">Parameter updated by the lookup to return any lookup code information that occurs within the lookup</param>
+        /// <param name="roundFirst">Flag on whether to round first before pricing lookup. Use Escutcheon</param>
+        /// <param name="priceBook">Price book to use for the lookup, specify 0 to use the window's currently selected price book</param>
+        /// <param name="bizSegment">Business segment to use for the lookup, configuration when the user configured the unit</param>
+        /// <returns>Price of the given parameter setup in FENMERO</returns>
+        /// <remarks>
+        /// All overloads of this function handle both API and QA as data sources, based on clients configuration.<br/>
+        /// </remarks>
+        float LookupPricingDim(string PriceCode, string PriceGroup, string Width, string Height, [System.Runtime.InteropServices.Optional] ref PricingReturnCodes ReturnCode, RoundFirst roundFirst, int priceBook, string bizSegment);
 
         /// <summary>
         /// NOTE: You should not call this method to perform price lookups and replace calculations based on prices with formulas and table

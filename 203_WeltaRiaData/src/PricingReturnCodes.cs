@@ -45,6 +45,9 @@ namespace WeltaRia.Data
 	WidthRoundedUp = RoundWidth,
 	HeightRoundedUp = RoundHeight,
 	BothRoundedUp = RoundAll,
-	ByWidthNoRound = NoRoundWidth
+	ByWidthNoRound = NoRoundWidth,
+	// The PK libraries' names for a price found (appended), and a lookup of theirs that has no code here.
+	ERR_PK_SUCCESS = Success, kOk = Success, Found = Success, NoErr = Success, NoAdjustment = NoRound,
+	Secondary = 25
 	}
 }

@@ -15,6 +15,8 @@ namespace WeltaRia.Data
 		/// <summary>SQLServer</summary>
 		SQLServer,
 		OleDb = AccessMDB,
-		SQLLite = SQLite
+		SQLLite = SQLite,
+		// Members the PK libraries name (appended).
+		Manufacturer_1 = 3
 	}
 }

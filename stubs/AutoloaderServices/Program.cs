@@ -27,7 +27,7 @@ using System.Xml.Linq;
 
 namespace AutoloaderServices
 {
-    public static class Program
+    public static partial class Program
     {
         private static readonly XNamespace Soap = "http://schemas.xmlsoap.org/soap/envelope/";
         private static readonly XNamespace Tns = "http://tempuri.org/";
@@ -72,14 +72,7 @@ namespace AutoloaderServices
                 object[] aValues = fnHandler(oArgs);
                 oBody = new XElement(Tns + (sMethod + "Response"), aValues[0] == null ? null : new XElement(Tns + (sMethod + "Result"), Text(aValues[0])));
                 for (int i = 1; i < aValues.Length; i += 2)
-                {
-                    string[] aList = aValues[i + 1] as string[];
-                    // A record goes as its fields' elements, given as name/value pairs.
-                    object[] aRecord = aValues[i + 1] as object[];
-                    oBody.Add(new XElement(Tns + (string)aValues[i], aRecord != null
-                        ? Enumerable.Range(0, aRecord.Length / 2).Select(f => new XElement(Tns + (string)aRecord[2 * f], Text(aRecord[2 * f + 1])))
-                        : aList == null ? (object)Text(aValues[i + 1]) : aList.Select(v => new XElement(Tns + "string", v))));
-                }
+                    oBody.Add(Element((string)aValues[i], aValues[i + 1]));
             }
             else
             {
@@ -91,6 +84,18 @@ namespace AutoloaderServices
             oContext.Response.ContentType = "text/xml; charset=utf-8";
             oContext.Response.OutputStream.Write(aResponse, 0, aResponse.Length);
             oContext.Response.Close();
+        }
+
+        /// <summary>A value as the element of its name: a record (name/value pairs) as its fields' elements, a list as its items.</summary>
+        private static XElement Element(string sName, object oValue)
+        {
+            string[] aList = oValue as string[];
+            object[] aRecord = oValue as object[];
+            if (oValue is IEnumerable<XElement>)
+                return new XElement(Tns + sName, ((IEnumerable<XElement>)oValue).Select(Namespaced));
+            return new XElement(Tns + sName, aRecord != null
+                ? Enumerable.Range(0, aRecord.Length / 2).Select(f => Element((string)aRecord[2 * f], aRecord[2 * f + 1]))
+                : aList == null ? (object)Text(oValue) : aList.Select(v => new XElement(Tns + "string", v)));
         }
 
         private static string Text(object oValue)
@@ -146,6 +151,7 @@ namespace AutoloaderServices
 
         static Program()
         {
+            AddSyncHandlers();
             // The database updates the server offers, as the XML each of these returns.
             foreach (string sMethod in new[] { "CheckDatabaseUpdate", "CheckBrandedDatabaseUpdate", "CheckSqlToAccessUpdate2" })
                 Handlers.Add(sMethod, a => new object[] { "Success", "ReturnXML", ServerData(sMethod + ".xml", "<DatabaseTables />") });

@@ -64,6 +64,8 @@ namespace DataDynamics.ActiveReports
             IsDirty = false;
         }
 
+        public void Run() { Run(true); }
+
         public void Run(bool syncDocument)
         {
             Document = new Document.Document();

@@ -53,7 +53,7 @@ namespace DataDynamics.ActiveReports.Toolbar
 
 namespace DataDynamics.ActiveReports.Viewer
 {
-    public enum ViewType { SinglePage, MultiplePage, Continuous }
+    public enum ViewType { SinglePage, MultiplePage, Continuous, Normal = SinglePage }
 
     public class ZoomCombo : ComboBox { }
 

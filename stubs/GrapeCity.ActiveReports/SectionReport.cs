@@ -1,8 +1,10 @@
 // Stand-in for the ActiveReports v9 section report engine (GrapeCity.ActiveReports), a whole outside product: only
 // the members the suite calls. A report is a list of sections holding controls; its layout is read from XML that
-// lists them (<Section Name=".." ><Control Type="TextBox" Name=".." Text=".."/></Section>); Run fills a
-// SectionDocument with one page holding the controls' texts; the exports write those texts (text export) or an
-// empty file. No rendering, scripting, printing or designer.
+// lists them (<Section Type="Detail" Name=".."><Control Type="TextBox" Name=".." Text=".." DataField=".."/></Section>).
+// Run lays out the controls' texts on pages of six lines an inch: a control with a DataField shows the text of that
+// XPath from the record (relative) or the data (absolute); a Detail section repeats for each record of the XML data
+// source's RecordsetPattern, the other sections come once. The text and HTML exports write those texts, the other
+// exports an empty file. No rendering, scripting, printing or designer.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -10,6 +12,7 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Drawing.Printing;
 using System.IO;
+using System.Net;
 using System.Xml;
 using GrapeCity.ActiveReports.Document;
 using GrapeCity.ActiveReports.Document.Section;
@@ -47,12 +50,13 @@ namespace GrapeCity.ActiveReports
             Sections.Clear();
             foreach (XmlElement s in doc.GetElementsByTagName("Section"))
             {
-                Section section = new Section { Name = s.GetAttribute("Name") };
+                Section section = new Section { Name = s.GetAttribute("Name"), Type = s.GetAttribute("Type") };
                 foreach (XmlElement c in s.GetElementsByTagName("Control"))
                 {
                     ARControl control = ARControl.Create(c.GetAttribute("Type"));
                     control.Name = c.GetAttribute("Name");
                     control.Text = c.GetAttribute("Text");
+                    control.DataField = c.GetAttribute("DataField");
                     if (control is SubReport subReport) subReport.ReportName = c.GetAttribute("ReportName");
                     section.Controls.Add(control);
                 }
@@ -64,12 +68,27 @@ namespace GrapeCity.ActiveReports
         public void Run(bool syncDocument)
         {
             Document = new SectionDocument();
-            Page page = new Page { Orientation = PageSettings.Orientation };
+            Data.XMLDataSource source = DataSource as Data.XMLDataSource;
+            XmlNode data = source?.GetData();
+            XmlNodeList records = data?.SelectNodes(source.RecordsetPattern);
+            XmlNode first = records != null && records.Count > 0 ? records[0] : data;
+            int linesPerPage = Math.Max(1, (int)((PageSettings.PaperHeight - PageSettings.Margins.Top - PageSettings.Margins.Bottom) * 6));
+            Page page = null;
             foreach (Section section in Sections)
-                foreach (ARControl control in section.Controls)
-                    if (control.Visible && !string.IsNullOrEmpty(control.Text))
+                foreach (XmlNode record in section.Type == "Detail" && records != null ? (IEnumerable)records : new[] { first })
+                    foreach (ARControl control in section.Controls)
+                    {
+                        if (!string.IsNullOrEmpty(control.DataField))
+                            control.Text = record?.SelectSingleNode(control.DataField)?.InnerText;
+                        if (!control.Visible || string.IsNullOrEmpty(control.Text))
+                            continue;
+                        if (page == null || page.Texts.Count == linesPerPage)
+                            Document.Pages.Add(page = new Page { Orientation = PageSettings.Orientation });
                         page.Texts.Add(control.Text);
-            Document.Pages.Add(page);
+                    }
+            // A report with nothing to show still makes its one page.
+            if (page == null)
+                Document.Pages.Add(page = new Page { Orientation = PageSettings.Orientation });
             CurrentPage = page;
         }
     }
@@ -130,6 +149,7 @@ namespace GrapeCity.ActiveReports.SectionReportModel
     public class Section
     {
         public string Name { get; set; }
+        public string Type { get; set; }
         public ControlCollection Controls { get; } = new ControlCollection();
     }
 
@@ -144,6 +164,7 @@ namespace GrapeCity.ActiveReports.SectionReportModel
         public string Name { get; set; }
         public bool Visible { get; set; } = true;
         public virtual string Text { get; set; }
+        public string DataField { get; set; }
 
         internal static ARControl Create(string type)
         {
@@ -201,6 +222,17 @@ namespace GrapeCity.ActiveReports.Data
             Document = new XmlDocument();
             Document.LoadXml(xml);
         }
+
+        /// <summary>The XML given, else the file of FileURL; null for neither.</summary>
+        internal XmlDocument GetData()
+        {
+            if (Document == null && !string.IsNullOrEmpty(FileURL))
+            {
+                Document = new XmlDocument();
+                Document.Load(FileURL);
+            }
+            return Document;
+        }
     }
 }
 
@@ -249,7 +281,7 @@ namespace GrapeCity.ActiveReports.Document.Section
 
 namespace GrapeCity.ActiveReports.Export
 {
-    /// <summary>The exports of the stand-in: the page texts, one line each, for text; an empty file otherwise.</summary>
+    /// <summary>The exports of the stand-in: the page texts, one line each, for text, in paragraphs for HTML; an empty file otherwise.</summary>
     public abstract class SectionExport : IDisposable
     {
         public virtual void Export(SectionDocument document, Stream stream) { }
@@ -284,6 +316,18 @@ namespace GrapeCity.ActiveReports.Export.Html.Section
         public bool Pagination { get; set; }
         public bool RemoveVerticalSpace { get; set; }
         public string Title { get; set; }
+
+        /// <summary>The page texts, a paragraph each, in one HTML page.</summary>
+        public override void Export(SectionDocument document, Stream stream)
+        {
+            StreamWriter writer = new StreamWriter(stream);
+            writer.WriteLine("<html><head><title>" + WebUtility.HtmlEncode(Title) + "</title></head><body>");
+            foreach (Page page in document.Pages)
+                foreach (string text in page.Texts)
+                    writer.WriteLine("<p>" + WebUtility.HtmlEncode(text) + "</p>");
+            writer.WriteLine("</body></html>");
+            writer.Flush();
+        }
 
         public void Export(SectionDocument document, Stream stream, string pageRange) { Export(document, stream); }
         public void Export(SectionDocument document, string filePath, string pageRange)

@@ -7,7 +7,7 @@ using System.Windows.Forms;
 namespace TenTec.Windows.iGridLib
 {
     public enum iGSortOrder { None, Ascending, Descending }
-    public enum iGSortType { Default, ByValue, ByText, ByImageIndex, Custom, CustomCompareMethod, String, ByAuxValue, DateTimeOutlookStyle, CaseSensitive }
+    public enum iGSortType { Default, ByValue, ByText, ByImageIndex, Custom, CustomCompareMethod, String, ByAuxValue, DateTimeOutlookStyle, CaseSensitive, UserDefined = Custom }
     public enum iGRowType { Normal, AutoGroupRow, AutoGroup = AutoGroupRow }
     public enum iGCellType { Text, Check, CheckBox = Check, Bool }
     public enum iGBool { NotSet, True, False }

@@ -1,5 +1,6 @@
 // Stand-in for the iGrid control (not served by NuGet): a grid of rows, keyed columns and cells with
-// selection and sort/group lists, written from the callers in DorroTo.GroupGrid. It paints no cells.
+// selection and sort/group lists, written from the callers in DorroTo.GroupGrid. It paints the column headers and the
+// rows' texts and selects a row on a click.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -130,9 +131,9 @@ namespace TenTec.Windows.iGridLib
             }
         }
 
-        // It paints nothing, so updates need no batching and grouping only tells the subclass.
+        // Grouping only tells the subclass; the rows are painted again after an update.
         public void BeginUpdate() { }
-        public void EndUpdate() { }
+        public void EndUpdate() { Invalidate(); }
         public void Group()
         {
             OnBeforeContentsGrouped(EventArgs.Empty);
@@ -146,6 +147,58 @@ namespace TenTec.Windows.iGridLib
         {
             if (selected) m_oSelected.Add(row); else m_oSelected.Remove(row);
             OnSelectionChanged(EventArgs.Empty);
+            Invalidate();
+        }
+
+        /// <summary>Paints the column headers and the visible rows' texts (a group row: its row text), the selected rows highlighted.</summary>
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            base.OnPaint(e);
+            const TextFormatFlags flags = TextFormatFlags.VerticalCenter | TextFormatFlags.EndEllipsis | TextFormatFlags.NoPrefix;
+            int top = CellsAreaBounds.Y;
+            if (Header.Visible)
+            {
+                e.Graphics.FillRectangle(SystemBrushes.Control, 0, 0, Width, top);
+                int left = 0;
+                foreach (iGCol col in Cols)
+                {
+                    if (!col.Visible) continue;
+                    TextRenderer.DrawText(e.Graphics, Convert.ToString(col.Text), Font, new Rectangle(left + 2, 0, col.Width - 2, top), ForeColor, flags);
+                    left += col.Width;
+                }
+            }
+            foreach (iGRow row in Rows)
+            {
+                if (!row.Visible) continue;
+                Rectangle bounds = new Rectangle(0, row.Y, Width, row.ShownHeight);
+                if (bounds.Y > Height) break;
+                Color fore = row.Selected ? SystemColors.HighlightText : ForeColor;
+                if (row.Selected) e.Graphics.FillRectangle(SystemBrushes.Highlight, bounds);
+                int left = row.Level * 16;
+                if (row.Type == iGRowType.AutoGroupRow)
+                {
+                    TextRenderer.DrawText(e.Graphics, row.RowTextCell.Text, Font, new Rectangle(left + 2, bounds.Y, Width - left, bounds.Height), fore, flags);
+                    continue;
+                }
+                foreach (iGCol col in Cols)
+                {
+                    if (!col.Visible) continue;
+                    TextRenderer.DrawText(e.Graphics, row.Cells[col.Index].Text, Font, new Rectangle(left + 2, bounds.Y, col.Width - 2, bounds.Height), fore, flags);
+                    left += col.Width;
+                }
+            }
+        }
+
+        /// <summary>A left click on a row makes it the one selected and current row.</summary>
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            base.OnMouseDown(e);
+            iGRow row = Rows.FromY(e.Y);
+            if (e.Button != MouseButtons.Left || row == null || !row.Selectable) return;
+            foreach (iGRow selected in m_oSelected.ToArray())
+                if (selected != row) selected.Selected = false;
+            row.Selected = true;
+            SetCurRow(row.Index);
         }
 
         protected virtual void OnSelectionChanged(EventArgs e) { SelectionChanged?.Invoke(this, e); }
@@ -164,7 +217,7 @@ namespace TenTec.Windows.iGridLib
         /// <summary>The stand-in edits no cell in place.</summary>
         public bool IsEditing { get { return false; } }
         /// <summary>The area under the column header where the rows are drawn.</summary>
-        public Rectangle CellsAreaBounds { get { int top = Header.Visible ? Header.Height : 0; return new Rectangle(0, top, Width, Math.Max(0, Height - top)); } }
+        public Rectangle CellsAreaBounds { get { int top = Header.Visible ? (Header.Height > 0 ? Header.Height : Font.Height + 6) : 0; return new Rectangle(0, top, Width, Math.Max(0, Height - top)); } }
         protected virtual void OnCustomSort(iGCustomSortEventArgs e) { }
         protected virtual void OnCustomGroupValue(iGCustomGroupValueEventArgs e) { }
         protected virtual void OnCellDynamicFormatting(iGCellDynamicFormattingEventArgs e) { }
@@ -336,11 +389,13 @@ namespace TenTec.Windows.iGridLib
             get
             {
                 int y = m_oGrid.CellsAreaBounds.Y;
-                for (int i = 0; i < Index; i++) if (m_oGrid.Rows[i].Visible) y += m_oGrid.Rows[i].Height;
+                for (int i = 0; i < Index; i++) if (m_oGrid.Rows[i].Visible) y += m_oGrid.Rows[i].ShownHeight;
                 return y;
             }
         }
-        /// <summary>The stand-in draws and scrolls nothing, so every row counts as shown.</summary>
+        /// <summary>The height the row is drawn with: its own, else one line of text.</summary>
+        internal int ShownHeight { get { return Height > 0 ? Height : m_oGrid.Font.Height + 4; } }
+        /// <summary>The stand-in scrolls nothing, so every row counts as shown.</summary>
         public void EnsureVisible() { }
         private iGRowPattern m_oPattern;
         /// <summary>Setting a pattern gives the row the pattern's style, height, level and tree button.</summary>
@@ -405,6 +460,8 @@ namespace TenTec.Windows.iGridLib
 
         public iGRow this[string key] { get { return m_oRows.Find(r => r.Key == key); } }
         public bool KeyExists(string key) { return this[key] != null; }
+        // Rows keep one height here (nothing is measured), so fitting the rows to their texts changes nothing.
+        public void AutoHeight() { }
         /// <summary>The visible row at a Y position in the grid (null above or below the rows).</summary>
         public iGRow FromY(int y) { int rowIndex, yDiff; return FromY(y, out rowIndex, out yDiff); }
         public iGRow FromY(int y, out int rowIndex, out int yDiff)
@@ -413,7 +470,7 @@ namespace TenTec.Windows.iGridLib
             {
                 if (!row.Visible) continue;
                 int top = row.Y;
-                if (y >= top && y < top + row.Height) { rowIndex = row.Index; yDiff = y - top; return row; }
+                if (y >= top && y < top + row.ShownHeight) { rowIndex = row.Index; yDiff = y - top; return row; }
             }
             rowIndex = -1; yDiff = 0;
             return null;
@@ -492,6 +549,7 @@ namespace TenTec.Windows.iGridLib
         private void Renumber(int from)
         {
             for (int i = from; i < m_oRows.Count; i++) m_oRows[i].Index = i;
+            m_oGrid.Invalidate();
         }
 
         public IEnumerator<iGRow> GetEnumerator() { return m_oRows.GetEnumerator(); }
@@ -560,7 +618,7 @@ namespace TenTec.Windows.iGridLib
                 if (Row == null || m_oCol == null) return Rectangle.Empty;
                 int left = 0;
                 foreach (iGCol col in Row.Grid.Cols) { if (col == m_oCol) break; if (col.Visible) left += col.Width; }
-                return new Rectangle(left, Row.Y, m_oCol.Width, Row.Height);
+                return new Rectangle(left, Row.Y, m_oCol.Width, Row.ShownHeight);
             }
         }
 

@@ -41,6 +41,25 @@ namespace Suite.Tests
             Directory.Delete(folder, true);
         }
 
+        // The server's time stamp is kept (encrypted) in the MachineID row that GetMID makes: it is read back to the
+        // second, and the writes right after a read and after a save go through (no reader left holding the file).
+        [Fact]
+        public void ServerTimeStamp_IsReadBack_AndTheNextWriteSucceeds()
+        {
+            clsDataAccess lda = CreateLocalDataAccess(out string folder);
+            lda.GetMID();
+            DateTime stamp = new DateTime(2026, 12, 15, 10, 30, 0);
+
+            lda.SaveServerTimeStamp(stamp);
+            Assert.Equal(stamp, lda.GetLastServerTimeStamp());
+            lda.SaveServerTimeStamp(stamp.AddHours(1));
+            lda.SetMID(Guid.NewGuid());
+
+            Assert.Equal(stamp.AddHours(1), lda.GetLastServerTimeStamp());
+            lda.Dispose();
+            Directory.Delete(folder, true);
+        }
+
         [Fact]
         public void GetNextMessage_ReadsTheHighestRankedSavedMessage()
         {

@@ -17,7 +17,10 @@ namespace DorroTo.GroupGrid.Aggregates
         DateMin,
         DateRange,
         YesNoAll,
-        YesNoAny
+        YesNoAny,
+        // The names the view library's grid adapters (075) use; those with no aggregate here show none.
+        PercentAll, PercentGroup, CountDistinct, SumDistinct, CalculateFromAggregates, Median,
+        Min = NumericMin, Max = NumericMax, Average = NumericAverage, Sum = NumericSum
     }
 
     /// <summary>

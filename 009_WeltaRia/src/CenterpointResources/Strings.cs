@@ -84,6 +84,7 @@ namespace WeltaRia.CenterpointResources
         public static string CanOnlyViewXMLForCurrentOpenQuote { get { return ResourceManager.GetString("CanOnlyViewXMLForCurrentOpenQuote", Culture); } }
         public static string CanTFindConfiguratorEntryForThisLineItems { get { return ResourceManager.GetString("CanTFindConfiguratorEntryForThisLineItems", Culture); } }
         public static string CancelOrder { get { return ResourceManager.GetString("CancelOrder", Culture); } }
+        public static string CancelDownload { get { return ResourceManager.GetString("CancelDownload", Culture); } }
         public static string CancelQuote { get { return ResourceManager.GetString("CancelQuote", Culture); } }
         public static string Canceled { get { return ResourceManager.GetString("Canceled", Culture); } }
         public static string CannotBeSavedBecauseItIsAlreadyOrderedToSaveChangesPleaseReorderQuote { get { return ResourceManager.GetString("CannotBeSavedBecauseItIsAlreadyOrderedToSaveChangesPleaseReorderQuote", Culture); } }
@@ -517,6 +518,7 @@ namespace WeltaRia.CenterpointResources
         public static string RemoveFromTree { get { return ResourceManager.GetString("RemoveFromTree", Culture); } }
         public static string RemoveQuoteFromProjectTree { get { return ResourceManager.GetString("RemoveQuoteFromProjectTree", Culture); } }
         public static string RemoveQuotesFromProjectTree { get { return ResourceManager.GetString("RemoveQuotesFromProjectTree", Culture); } }
+        public static string RenameProject { get { return ResourceManager.GetString("RenameProject", Culture); } }
         public static string ResetLastUpdate { get { return ResourceManager.GetString("ResetLastUpdate", Culture); } }
         public static string ResetLock { get { return ResourceManager.GetString("ResetLock", Culture); } }
         public static string ResourceScheduling { get { return ResourceManager.GetString("ResourceScheduling", Culture); } }

@@ -10,6 +10,8 @@ namespace DorroTo.RenderControl.DrawDXF
 		/// </summary>
 		None=0,
 		SpecialUnit=1,
-		StainedGlass=2
+		StainedGlass=2,
+		// Named by 225 (the manual line's CAD drawing).
+		Native=3,
 	}
 }

@@ -5,6 +5,12 @@ namespace DorroTo.RenderControl.Primes {
     public enum DimensionOrientation {
         Vertical,
         Horizontal,
-        Angle
+        Angle,
+        // The parametric shapes' name for a dimension along the height.
+        eOnHeight = Vertical,
+        // Members the PK libraries name (appended).
+        RadiusDiameter = 3,
+        // A dimension along the object: drawn at its angle.
+        AlongTheObject = Angle
     }
 }

@@ -1235,7 +1235,9 @@ namespace DorroTo.RenderControl.Primes
     #region enums
     public enum RegionType
     {
-      Line, Arc, Text, Image
+      Line, Arc, Text, Image,
+        // Members the PK libraries name (appended).
+        ImageMask = 5,
     }
     public enum RegionTextLocation
     {
@@ -1728,6 +1730,14 @@ namespace DorroTo.RenderControl.Primes
       // The radians are converted to degrees and passed to the degree overload, which applies the
       // stored-angle transform.
       AddArc(xCenter, yCenter, radius, PrimeHelper.ConvertRadiansToDegrees(startradians), PrimeHelper.ConvertRadiansToDegrees(endradians));
+    }
+
+    /// <summary>
+    /// The radians form for callers that measure in double (the parametric shapes).
+    /// </summary>
+    public void AddArc(double xCenter, double yCenter, double radius, double startradians, double endradians)
+    {
+      AddArc((float)xCenter, (float)yCenter, (float)radius, (float)startradians, (float)endradians);
     }
 
     /// <summary>

@@ -14,6 +14,8 @@ namespace DorroTo.RenderControl.Primes {
         DrawRegion,
         DrawText,
         DrawImage,
-        Draw3DMesh
+        Draw3DMesh,
+        // The PK libraries' names for the same primes (appended).
+        Region = DrawRegion, Line = DrawLine, Arc = DrawArc, Rectangle = DrawRectangle
     }
 }

@@ -22,5 +22,8 @@ namespace WeltaRia.WebCommon.Encryption
         public string Base64 { get { return Convert.ToBase64String(Bytes); } }
 
         public string GetText(Encoding encoding) { return encoding.GetString(Bytes); }
+
+        /// <summary>The bytes as hexadecimal digits, two a byte (100's binary SQL literals).</summary>
+        public string ToHex() { return BitConverter.ToString(Bytes).Replace("-", ""); }
     }
 }

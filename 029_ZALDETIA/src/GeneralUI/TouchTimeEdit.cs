@@ -86,7 +86,7 @@ namespace ZALDETIA.GeneralUI
 					this.Text = "Edit Touch Time";
 					LoadTouchTime();
 					break;
-				case TouchTimesContext.Problem:
+				case TouchTimesContext.TouchTimeProblems:
 					this.Text = "Edit Touch Time Problem";
                     if (m_oAppObject.AppConfig.TouchTimeConfiguration.FilterTouchTimes)
                     {
@@ -97,11 +97,11 @@ namespace ZALDETIA.GeneralUI
 					LoadTouchTimeData();
 					LoadRelationShips();
 					break;
-				case TouchTimesContext.Service:
+				case TouchTimesContext.TouchTimeServices:
 					this.Text = "Edit Touch Time Service";
 					LoadTouchTimeData();
 					break;
-				case TouchTimesContext.Component:
+				case TouchTimesContext.TouchTimeComponents:
 					this.Text = "Edit Touch Time Component";
 					LoadTouchTimeData();
 					break;
@@ -178,22 +178,22 @@ namespace ZALDETIA.GeneralUI
 
 			if (m_oAppObject.User.Manufacturer)
 			{
-                COMPONENTS = m_oAppObject.RemoteDataAccessSQL.GetAllTouchTimeData(TouchTimesContext.Component, m_iLicenseID);
+                COMPONENTS = m_oAppObject.RemoteDataAccessSQL.GetAllTouchTimeData(TouchTimesContext.TouchTimeComponents, m_iLicenseID);
 			}
 			else
 			{
-				m_oAppObject.RemoteDataAccess.GetAllTouchTimeData(TouchTimesContext.Component, m_iLicenseID, ref COMPONENTS);
+				m_oAppObject.RemoteDataAccess.GetAllTouchTimeData(TouchTimesContext.TouchTimeComponents, m_iLicenseID, ref COMPONENTS);
 			}
 
 			TouchTimeDataList SERVICES = new TouchTimeDataList();
 
 			if (m_oAppObject.User.Manufacturer)
 			{
-                SERVICES = m_oAppObject.RemoteDataAccessSQL.GetAllTouchTimeData(TouchTimesContext.Service, m_iLicenseID);
+                SERVICES = m_oAppObject.RemoteDataAccessSQL.GetAllTouchTimeData(TouchTimesContext.TouchTimeServices, m_iLicenseID);
 			}
 			else
 			{
-				m_oAppObject.RemoteDataAccess.GetAllTouchTimeData(TouchTimesContext.Service, m_iLicenseID, ref SERVICES);
+				m_oAppObject.RemoteDataAccess.GetAllTouchTimeData(TouchTimesContext.TouchTimeServices, m_iLicenseID, ref SERVICES);
 			}
 
 			TouchTimeRelationshipList RELATIONSHIPS = new TouchTimeRelationshipList();
@@ -339,7 +339,7 @@ namespace ZALDETIA.GeneralUI
 						}
 					}
 					break;
-				case TouchTimesContext.Problem:
+				case TouchTimesContext.TouchTimeProblems:
 					// The problem record is saved first so that the ID it returns, which may be
 					// new when m_iEditID was 0, is used for its relationships.
 					int iProblemID = SaveTouchTimeData();
@@ -347,8 +347,8 @@ namespace ZALDETIA.GeneralUI
 					//Relationships
 					SaveTouchTimeRelationships(iProblemID);
 					break;
-				case TouchTimesContext.Service:
-				case TouchTimesContext.Component:
+				case TouchTimesContext.TouchTimeServices:
+				case TouchTimesContext.TouchTimeComponents:
 				default:
 					SaveTouchTimeData();
 					break;
@@ -437,13 +437,13 @@ namespace ZALDETIA.GeneralUI
 						m_bShowGeneralTouchTime = false;
 						m_bShowRelationships = false;
 						break;
-					case TouchTimesContext.Problem:
+					case TouchTimesContext.TouchTimeProblems:
 						m_bShowTouchTime = false;
 						m_bShowGeneralTouchTime = true;
 						m_bShowRelationships = true;
 						break;
-					case TouchTimesContext.Service:
-					case TouchTimesContext.Component:
+					case TouchTimesContext.TouchTimeServices:
+					case TouchTimesContext.TouchTimeComponents:
 					default:
 						m_bShowTouchTime = false;
 						m_bShowGeneralTouchTime = true;

@@ -317,20 +317,20 @@ namespace ZALDETIA.GeneralUI
                 {
                     switch (section)
                     {
-                        case TouchTimesContext.Component:
+                        case TouchTimesContext.TouchTimeComponents:
                             colComponent.DisplayIndex = i;
                             break;
-                        case TouchTimesContext.Problem:
+                        case TouchTimesContext.TouchTimeProblems:
                             colProblem.DisplayIndex = i;
                             break;
-                        case TouchTimesContext.Service:
+                        case TouchTimesContext.TouchTimeServices:
                             colService.DisplayIndex = i;
                             break;
                     }
                     i++;
                 }
             }
-            m_lstComponents = m_oAppObject.DataAccess.GetAllTouchTimeData(TouchTimesContext.Component, m_iLicenseID);
+            m_lstComponents = m_oAppObject.DataAccess.GetAllTouchTimeData(TouchTimesContext.TouchTimeComponents, m_iLicenseID);
 
             if (m_lstComponents != null)
             {
@@ -347,7 +347,7 @@ namespace ZALDETIA.GeneralUI
                 colComponent.ValueMember = "ID";
             }
 
-            m_lstServices = m_oAppObject.DataAccess.GetAllTouchTimeData(TouchTimesContext.Service, m_iLicenseID);
+            m_lstServices = m_oAppObject.DataAccess.GetAllTouchTimeData(TouchTimesContext.TouchTimeServices, m_iLicenseID);
             if (m_lstServices != null)
             {
                 if (m_oAppObject.AppConfig.TouchTimeConfiguration.FilterTouchTimes)
@@ -360,7 +360,7 @@ namespace ZALDETIA.GeneralUI
                 colService.ValueMember = "ID";
             }
 
-            m_lstProblems = m_oAppObject.DataAccess.GetAllTouchTimeData(TouchTimesContext.Problem, m_iLicenseID);
+            m_lstProblems = m_oAppObject.DataAccess.GetAllTouchTimeData(TouchTimesContext.TouchTimeProblems, m_iLicenseID);
             if (m_lstProblems != null)
             {
                 if (m_oAppObject.AppConfig.TouchTimeConfiguration.FilterTouchTimes)

@@ -11,7 +11,7 @@ namespace ZALDETIA.InventoryManager
     public enum CostMethods
     {
         Standard,
-        Average,
+        WeightedAverage,
         LastCost,
         FIFO,
         LIFO

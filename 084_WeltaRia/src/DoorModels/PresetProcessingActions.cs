@@ -13,6 +13,14 @@ namespace WeltaRia.DoorModels
         SetCurrentAnswer = 1 << 0,
         LockQuestion = 1 << 1,
         HideOtherAnswers = 1 << 2,
-        SetCurrentFreeTextOnly = 1 << 3
+        SetCurrentFreeTextOnly = 1 << 3,
+        // Members the PK libraries name (appended).
+        AnswerQuestions = 4,
+        ChangeAllLockStates = 8,
+        ChangeVisibility = 16,
+        FilterDimensions = 32,
+        FindOnly = 64,
+        SetOtherQuestionValues = 128,
+        SetWindowQuestionValues = 256,
     }
 }

@@ -27,6 +27,8 @@ namespace ZALDETIA.CommonLibrary.Brands
         public int PKVersion { get; set; }
         /// <summary>The path of the brand's local product knowledge database file.</summary>
         public string LocalDatabaseLocation { get; set; }
+        /// <summary>The connection string of the brand's SQL Server database (named by 147's BOM generator).</summary>
+        public string SqlConnectionString { get; set; }
 
         /// <summary>
         /// A hotfix database gets an ID of its own, above every real brand's (BrandsHelper.SetHotFixBrandIDs).
@@ -34,6 +36,14 @@ namespace ZALDETIA.CommonLibrary.Brands
         public void SetHotFixBrandID(int brandID)
         {
             BrandID = brandID;
+        }
+
+        /// <summary>
+        /// The brand's connection: the Paradigm Plus connection (its server and login) pointed at the brand's database.
+        /// </summary>
+        public void SetSqlConnectionFromParadigmConnection(string paradigmPlusConnectionString)
+        {
+            SqlConnectionString = CreateBrandedParadigmPlusConnectionStringFromParadigmPlusConnectionString(paradigmPlusConnectionString, DatabaseName);
         }
 
         /// <summary>

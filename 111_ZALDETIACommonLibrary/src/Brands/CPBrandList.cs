@@ -47,12 +47,9 @@ namespace ZALDETIA.CommonLibrary.Brands
         public void LoadBinarySerialization(byte[] data)
         {
             Clear();
-            string xml = WeltaRia.WebCommon.XmlPropertySerialization.FromBinary(data);
-            if (xml == null)
-                return;
-            XmlDocument document = new XmlDocument();
-            document.LoadXml(xml);
-            LoadSerialization(document.DocumentElement);
+            XmlElement root = WeltaRia.WebCommon.XmlPropertySerialization.LoadDocument(data);
+            if (root != null)
+                LoadSerialization(root);
         }
     }
 }

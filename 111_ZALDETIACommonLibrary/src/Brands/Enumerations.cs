@@ -52,7 +52,9 @@ namespace ZALDETIA.CommonLibrary.Brands
         // Named by 009 (Form1).
         OutdoorBrandFilterByPackageRule = 23, OutdoorColorFilterByPackageRule,
         // Named by 078 (new quote: the brand checked against the client picked).
-        ClientSelect = 25
+        ClientSelect = 25,
+        // Named by 044's PKToolsConfig (the PK tools' brand filter).
+        LocalData = 26
     }
 
     /// <summary>

@@ -564,7 +564,9 @@ namespace ZALDETIA.CommonLibrary.NameValue
             ProfileCategory,
             // Named by 233's pricing profile groups (a brand's custom change codes and its custom list price codes).
             BrandCustomChanges,
-            CustomListPrice
+            CustomListPrice,
+            // Members the PK libraries name (appended).
+            Series = 8, PricingModifier
         }
         #endregion
         #region Methods

@@ -199,7 +199,13 @@ namespace ZALDETIA.CommonLibrary.ProductGroups
 		WindowSetDimensionHeight = 97,
 		WindowSetDimensionWidth = 98,
 		WindowsetQuestions = 99,
-		WrappingQuestions = 100
+		WrappingQuestions = 100,
+		// Named by 074's combination links (the editor's product groups), each under its path.
+		Windows = WSIDtoWID,
+		Wrapping = WSIDtoWIDtoWrapping,
+		HorizontalMull = WSIDToMullH,
+		VerticalMull = WSIDToMullV,
+		MullOptions = MullOption
 	}
 
 	/// <summary>

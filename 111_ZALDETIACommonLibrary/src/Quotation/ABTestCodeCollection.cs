@@ -130,6 +130,17 @@ namespace ZALDETIA.CommonLibrary.ABTesting
         }
 
         /// <summary>
+        /// The ABTestCodes element as text (the invoice XML carries it).
+        /// </summary>
+        public string GetSerialization()
+        {
+            System.Text.StringBuilder sb = new System.Text.StringBuilder();
+            using (XmlWriter w = XmlWriter.Create(sb, new XmlWriterSettings { OmitXmlDeclaration = true }))
+                WriteSerialization(w);
+            return sb.ToString();
+        }
+
+        /// <summary>
         /// Reads the ABTestCodes element that WriteSerialization wrote, replacing the codes held.
         /// </summary>
         public void LoadSerialization(XmlNode node)

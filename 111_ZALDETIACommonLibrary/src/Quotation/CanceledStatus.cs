@@ -19,6 +19,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 009 (WeltaRia.ClientApplication).
 		Uncanceled = False,
 		// Named by 009 (Form1).
-		Enabled = 3, QuotedNoActionTaken
+		Enabled = 3, QuotedNoActionTaken,
+		// Named by 087 (the invoice XML creator) (appended).
+		YesLine = True
 	}
 }

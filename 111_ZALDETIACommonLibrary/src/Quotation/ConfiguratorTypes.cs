@@ -198,5 +198,18 @@ namespace ZALDETIA.CommonLibrary
         Core = 482, Elevations, POWH, Panel, PanelDoor, PanelUnitCurtainwall, ReplacementParts, Sales, StandardProducts, canadianCabinets, swedishCabinets, lineItem, BoltOn, CommercialToolConfigurator,
         // Named by 269 (FormEditGroup: the part configurator types a group may take; their table numbers are not in the checkout).
         PartChecklist = 496, ConfigPartChecklist, Options,
+        // Named by the line configurators (107, 138, 139, 225).
+        ManualLine = ManualLineType, ManualLineContractor = ManualLineForContractor, NonConfiguratorPart = NonConfigPart, NonConfiguredParts = NonConfigPart,
+        SimpleAddOn = 610, ProjectConfigurator = 611, UserEnteredPart = 612,
+        // Named by 138 (the manual line and the documents under it).
+        ptConfigurator = 613, ptZALDETIADocument = 614,
+        // Named by 087 (the invoice XML creator) (appended).
+        ZALDETIAWindow = 615, TouchTime = 616, FinalSite = 617, AddToOrderConfigurator = 618,
+        // Named by 091 (the XML EDI import) (appended).
+        ConfigurableOnly = 619, EDI = 620, QuickSpecSelectAmateProductLine = 621,
+        // Named by 101 (the older tax helper, where 005's PricingShared has Contractor and ExtraItem).
+        NonItem = Contractor, OptionalItem = ExtraItem,
+        // Named by 118 (the load test wrapper): the base (window and door) configurator.
+        Base = WindowAndDoor
     }
 }

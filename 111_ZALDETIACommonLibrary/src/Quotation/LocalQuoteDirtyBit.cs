@@ -33,5 +33,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		QuoteStructureDirty = 45,
 		// appended for 078 MasterControlQoute (h078b)
 		Unknown = 46,
+		// Named by 118 (the load test wrapper, once the quote is on the server): clean.
+		Saved = None,
 	} 
 }

@@ -188,5 +188,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 070 (LineItemInfo).
         EditedForComputerPricing = 538,
         Budget = 539,
+        // Named by 087 (the invoice XML creator) (appended).
+        Started = 540, OrderedVendorDocumentsReceived = 541, StartedVendorDocumentsReceived = 542,
+        // Named by 091 (the XML EDI import) (appended).
+        NeedsInformation = 543, POSent = 544, PostAMATE2Order = 545, Quotation = 546
 	}
 }

@@ -31,6 +31,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 006 (a cancelled special order sent back to the queue).
 		STATUS_REQUEUED = 21,
 		// Named by 078 (FormSpecialOrder: the engineering steps of a special order).
-		OfflineApprovalReceived = 22, Engineering_Ready_for_Approval, SalesChangesComplete, DrawingComplete, QuotePricedForBOM, Engineering_Complete
+		OfflineApprovalReceived = 22, Engineering_Ready_for_Approval, SalesChangesComplete, DrawingComplete, QuotePricedForBOM, Engineering_Complete,
+		// Named by 225 (a manual line asks for a special order).
+		Requesting = 28
 	}
 }

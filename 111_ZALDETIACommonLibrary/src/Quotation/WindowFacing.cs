@@ -9,6 +9,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
     {
         Left,
         Right,
-        NotSupported
+        NotSupported,
+        // Named by 091 (the XML EDI import) (appended).
+        None = NotSupported
     }
 }

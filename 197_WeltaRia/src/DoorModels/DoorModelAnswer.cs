@@ -16,7 +16,9 @@ namespace WeltaRia.DoorModels
         /// <summary>
         /// An offset added to a specific dimension
         /// </summary>
-        OffsetFromSize
+        OffsetFromSize,
+        // Members the PK libraries name (appended).
+        OffsetDimension = 3,
     } 
     #endregion
 
@@ -45,7 +47,12 @@ namespace WeltaRia.DoorModels
         /// <summary>
         /// Overall height of door slab
         /// </summary>
-        SlabHeight
+        SlabHeight,
+        // Members the PK libraries name (appended).
+        Height = 6,
+        TotalMulledHeight = 7,
+        TotalMulledWidth = 8,
+        Width = 9,
     } 
     #endregion
 }

@@ -37,7 +37,10 @@ namespace WeltaRia.DoorModels
         /// <summary>
         /// Grille application question preset
         /// </summary>
-        GrilleAppQuestion
+        GrilleAppQuestion,
+        // Members the PK libraries name (appended).
+        Visualization = 8,
+        Window = 9,
     }
     #endregion
 }

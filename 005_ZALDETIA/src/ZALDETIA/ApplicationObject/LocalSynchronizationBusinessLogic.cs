@@ -1952,7 +1952,7 @@ namespace ZALDETIA.ApplicationObject
                 LogSyncMessage("Loading TouchTimeComponents to sync");
                 // The touch-time components, services and problems use the same fetch and save
                 // calls, separated only by TouchTimesContext, and all follow the TouchTimes bit.
-                enmReturnCode = m_oRemoteDataAccess.GetAllTouchTimeData(TouchTimesContext.List, licenseID, ref oTouchTimeComponents);
+                enmReturnCode = m_oRemoteDataAccess.GetAllTouchTimeData(TouchTimesContext.TouchTimeComponents, licenseID, ref oTouchTimeComponents);
             }
             else
             {
@@ -1966,7 +1966,7 @@ namespace ZALDETIA.ApplicationObject
                     LogSyncMessage("Syncing TouchTimeComponents");
                 }
                 //put the list into the local database
-                if (!m_oLocalDataAccess.SaveTouchTimeData(TouchTimesContext.List, oTouchTimeComponents, licenseID, m_oSyncConnection))
+                if (!m_oLocalDataAccess.SaveTouchTimeData(TouchTimesContext.TouchTimeComponents, oTouchTimeComponents, licenseID, m_oSyncConnection))
                 {
                     bErrorCondition = true;
                     errorMessage = "Failed to add touch time components to the local database";
@@ -2004,7 +2004,7 @@ namespace ZALDETIA.ApplicationObject
             if ((loginSynchronizationCategories & LoginSynchronizationCategories.TouchTimes) == LoginSynchronizationCategories.TouchTimes)
             {
                 LogSyncMessage("Loading TouchTimeServices to sync");
-                enmReturnCode = m_oRemoteDataAccess.GetAllTouchTimeData(TouchTimesContext.Labor, licenseID, ref oTouchTimeServices);
+                enmReturnCode = m_oRemoteDataAccess.GetAllTouchTimeData(TouchTimesContext.TouchTimeServices, licenseID, ref oTouchTimeServices);
             }
             else
             {
@@ -2018,7 +2018,7 @@ namespace ZALDETIA.ApplicationObject
                     LogSyncMessage("Syncing TouchTimeServices");
                 }
                 //put the list into the local database
-                if (!m_oLocalDataAccess.SaveTouchTimeData(TouchTimesContext.Labor, oTouchTimeServices, licenseID, m_oSyncConnection))
+                if (!m_oLocalDataAccess.SaveTouchTimeData(TouchTimesContext.TouchTimeServices, oTouchTimeServices, licenseID, m_oSyncConnection))
                 {
                     bErrorCondition = true;
                     errorMessage = "Failed to add touch time services to the local database";
@@ -2052,7 +2052,7 @@ namespace ZALDETIA.ApplicationObject
             if ((loginSynchronizationCategories & LoginSynchronizationCategories.TouchTimes) == LoginSynchronizationCategories.TouchTimes)
             {
                 LogSyncMessage("Loading TouchTimeProblems to sync");
-                enmReturnCode = m_oRemoteDataAccess.GetAllTouchTimeData(TouchTimesContext.Problem, licenseID, ref oTouchTimeProblems);
+                enmReturnCode = m_oRemoteDataAccess.GetAllTouchTimeData(TouchTimesContext.TouchTimeProblems, licenseID, ref oTouchTimeProblems);
             }
             else
             {
@@ -2066,7 +2066,7 @@ namespace ZALDETIA.ApplicationObject
                     LogSyncMessage("Syncing TouchTimeProblems");
                 }
                 //put the list into the local database
-                if (!m_oLocalDataAccess.SaveTouchTimeData(TouchTimesContext.Problem, oTouchTimeProblems, licenseID, m_oSyncConnection))
+                if (!m_oLocalDataAccess.SaveTouchTimeData(TouchTimesContext.TouchTimeProblems, oTouchTimeProblems, licenseID, m_oSyncConnection))
                 {
                     bErrorCondition = true;
                     errorMessage = "Failed to add touch time problems to the local database";

@@ -1,5 +1,5 @@
 // BaseCampDealerIntegrationStrayInfoInput/Output: missing from the first commit; written from their callers (072's
-// GetBaseCampDealerIntegrationStrayInfo; 216 reads the names and tax values of the output).
+// GetBaseCampDealerIntegrationStrayInfo; 216 reads the names, tax values and client extra fields of the output).
 using System;
 
 namespace WeltaRia.WebCommon
@@ -20,9 +20,12 @@ namespace WeltaRia.WebCommon
         public string CurrencyName { get; set; }
         public string UserName { get; set; }
         public string TaxCodeName { get; set; }
-        public double TaxCodeSurtaxRate { get; set; }
-        public double TaxCodeSurtaxLimit { get; set; }
+        public decimal TaxCodeSurtaxRate { get; set; }
+        public decimal TaxCodeSurtaxLimit { get; set; }
         public string ShippingBranchName { get; set; }
+        public string ShippingMethodName { get; set; }
+        public string ShippingZoneName { get; set; }
+        public string[] ClientExtraFields { get; set; }
         public bool UseCustomerListPriceCodes { get; set; }
 
         public void LoadSerialization(string xml)

@@ -15,6 +15,6 @@ namespace WeltaRia.WebCommon
         {
             return XmlPropertySerialization.GetSerialization(this);
         }
-        public byte[] GetBinarySerialization() { return System.Text.Encoding.UTF8.GetBytes(WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this)); }
+        public byte[] GetBinarySerialization() { return XmlPropertySerialization.GetBinarySerialization(this); }
     }
 }

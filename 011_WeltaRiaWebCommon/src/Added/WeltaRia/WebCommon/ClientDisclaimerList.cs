@@ -11,11 +11,8 @@ namespace WeltaRia.WebCommon
         /// </summary>
         public void LoadSerialization(string xml)
         {
-            Clear();
-            List<ClientDisclaimer> items = XmlPropertySerialization.LoadSerialization<List<ClientDisclaimer>>(xml);
-            if (items != null)
-                AddRange(items);
+            XmlPropertySerialization.LoadList(this, xml);
         }
-        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<ClientDisclaimer> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<ClientDisclaimer>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
+        public void LoadBinarySerialization(byte[] data) { XmlPropertySerialization.LoadList(this, data); }
     }
 }

@@ -20,8 +20,7 @@ namespace WeltaRia.WebCommon
         /// </summary>
         public void LoadSerialization(byte[] data)
         {
-            using (System.IO.MemoryStream stream = new System.IO.MemoryStream(data))
-                ReadXml(stream, XmlReadMode.ReadSchema);
+            ReadXml(new System.Xml.XmlNodeReader(XmlPropertySerialization.LoadDocument(data)), XmlReadMode.ReadSchema);
         }
     }
 }

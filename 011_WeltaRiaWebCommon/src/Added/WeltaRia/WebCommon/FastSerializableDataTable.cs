@@ -11,8 +11,7 @@ namespace WeltaRia.WebCommon
         /// </summary>
         public void LoadSerialization(byte[] data)
         {
-            using (System.IO.MemoryStream stream = new System.IO.MemoryStream(data))
-                ReadXml(stream);
+            ReadXml(new System.Xml.XmlNodeReader(XmlPropertySerialization.LoadDocument(data)));
         }
     }
 }

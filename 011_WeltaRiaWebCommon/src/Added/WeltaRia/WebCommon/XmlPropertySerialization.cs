@@ -1,5 +1,6 @@
 // XmlPropertySerialization: the XML form (public properties) in which the client and the server exchange the lists and
 // settings objects written this session whose serialization the first commit lacks (072's RemoteDataAccess calls).
+using System.Collections.Generic;
 using System.IO;
 using System.Text;
 using System.Xml;
@@ -26,6 +27,37 @@ namespace WeltaRia.WebCommon
                 return null;
             using (StringReader reader = new StringReader(xml))
                 return (T)new XmlSerializer(typeof(T)).Deserialize(reader);
+        }
+
+        /// <summary>
+        /// Replaces the list's items with those the XML (GetSerialization's form) holds; none for an empty string.
+        /// </summary>
+        public static void LoadList<T>(List<T> list, string xml)
+        {
+            list.Clear();
+            List<T> items = LoadSerialization<List<T>>(xml);
+            if (items != null)
+                list.AddRange(items);
+        }
+
+        /// <summary>
+        /// The same from GetBinarySerialization's bytes.
+        /// </summary>
+        public static void LoadList<T>(List<T> list, byte[] data)
+        {
+            LoadList(list, FromBinary(data));
+        }
+
+        /// <summary>
+        /// The root element of the XML document the bytes hold (whatever their encoding); null for none.
+        /// </summary>
+        public static XmlElement LoadDocument(byte[] data)
+        {
+            if (data == null || data.Length == 0)
+                return null;
+            XmlDocument document = new XmlDocument();
+            document.Load(new MemoryStream(data));
+            return document.DocumentElement;
         }
 
         /// <summary>

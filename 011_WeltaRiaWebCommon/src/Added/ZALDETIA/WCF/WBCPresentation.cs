@@ -33,9 +33,7 @@ namespace ZALDETIA.WCF
         /// </summary>
         public static void LoadListFromSerialization(List<WBCPresentation> list, string xml)
         {
-            List<WBCPresentation> presentations = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<WBCPresentation>>(xml);
-            if (presentations != null)
-                list.AddRange(presentations);
+            WeltaRia.WebCommon.XmlPropertySerialization.LoadList(list, xml);
         }
     }
 }

@@ -10,7 +10,7 @@ namespace ZALDETIA.CommonLibrary
         }
         public string BillToSearchString { get; set; }
         public string ExtraField4SearchString { get; set; }
-        public byte[] GetBinarySerialization() { return System.Text.Encoding.UTF8.GetBytes(WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this)); }
+        public byte[] GetBinarySerialization() { return WeltaRia.WebCommon.XmlPropertySerialization.GetBinarySerialization(this); }
         public string IntegrationIDSearchString { get; set; }
         public bool IsManufacturer { get; set; }
         public string NameSearchString { get; set; }

@@ -6,8 +6,8 @@ namespace ZALDETIA.CommonLibrary
     public class ClientToPKVendorClientDataList : List<ClientToPKVendorClientData>
     {
         public System.Guid ClientID { get; set; }
-        public byte[] GetBinarySerialization() { return System.Text.Encoding.UTF8.GetBytes(WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this)); }
-        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<ClientToPKVendorClientData> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<ClientToPKVendorClientData>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
+        public byte[] GetBinarySerialization() { return WeltaRia.WebCommon.XmlPropertySerialization.GetBinarySerialization(this); }
+        public void LoadBinarySerialization(byte[] data) { WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, data); }
 
         public ClientToPKVendorClientDataList()
         {

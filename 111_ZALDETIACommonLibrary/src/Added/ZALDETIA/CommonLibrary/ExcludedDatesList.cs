@@ -11,11 +11,8 @@ namespace ZALDETIA.CommonLibrary
         /// </summary>
         public void LoadSerialization(string xml)
         {
-            Clear();
-            List<ExcludedDates> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<ExcludedDates>>(xml);
-            if (items != null)
-                AddRange(items);
+            WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, xml);
         }
-        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<ExcludedDates> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<ExcludedDates>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
+        public void LoadBinarySerialization(byte[] data) { WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, data); }
     }
 }

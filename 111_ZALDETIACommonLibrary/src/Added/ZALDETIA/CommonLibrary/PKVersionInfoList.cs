@@ -26,10 +26,7 @@ namespace ZALDETIA.CommonLibrary
     {
         public void LoadSerialization(string xml)
         {
-            Clear();
-            List<PKVersionInfo> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<PKVersionInfo>>(xml);
-            if (items != null)
-                AddRange(items);
+            WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, xml);
         }
     }
 }

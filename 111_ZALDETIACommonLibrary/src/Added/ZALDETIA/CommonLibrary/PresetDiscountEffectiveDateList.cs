@@ -5,6 +5,6 @@ namespace ZALDETIA.CommonLibrary
 {
     public class PresetDiscountEffectiveDateList : List<PresetDiscountEffectiveDate>
     {
-        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<PresetDiscountEffectiveDate> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<PresetDiscountEffectiveDate>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
+        public void LoadBinarySerialization(byte[] data) { WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, data); }
     }
 }

@@ -14,6 +14,6 @@ namespace ZALDETIA.CommonLibrary
 
         public int ID { get; set; }
         public string Name { get; set; } = string.Empty;
-        public byte[] GetBinarySerialization() { return System.Text.Encoding.UTF8.GetBytes(WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this)); }
+        public byte[] GetBinarySerialization() { return WeltaRia.WebCommon.XmlPropertySerialization.GetBinarySerialization(this); }
     }
 }

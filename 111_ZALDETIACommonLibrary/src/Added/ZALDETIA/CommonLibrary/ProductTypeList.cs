@@ -6,7 +6,7 @@ namespace ZALDETIA.CommonLibrary
     public class ProductTypeList : List<ProductType>
     {
         /// <summary>The list as XML (the server's reply to GetDataForLocalSync for product types).</summary>
-        public void LoadSerialization(string xml) { Clear(); System.Collections.Generic.List<ProductType> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<ProductType>>(xml); if (items != null) AddRange(items); }
-        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<ProductType> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<ProductType>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
+        public void LoadSerialization(string xml) { WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, xml); }
+        public void LoadBinarySerialization(byte[] data) { WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, data); }
     }
 }

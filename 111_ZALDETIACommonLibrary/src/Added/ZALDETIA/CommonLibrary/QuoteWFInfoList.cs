@@ -11,12 +11,9 @@ namespace ZALDETIA.CommonLibrary
         /// </summary>
         public void LoadSerialization(string xml)
         {
-            Clear();
-            List<QuoteWFInfo> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<QuoteWFInfo>>(xml);
-            if (items != null)
-                AddRange(items);
+            WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, xml);
         }
-        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<QuoteWFInfo> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<QuoteWFInfo>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
+        public void LoadBinarySerialization(byte[] data) { WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, data); }
         public int TotalQuoteCount { get; set; }
         /// <summary>Orders the list by the chosen field, ascending.</summary>
         public void Sort(QuoteWFInfoSortOptions option)

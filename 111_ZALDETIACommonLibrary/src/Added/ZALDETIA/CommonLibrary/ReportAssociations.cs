@@ -11,10 +11,7 @@ namespace ZALDETIA.CommonLibrary
         /// </summary>
         public void LoadSerialization(string xml)
         {
-            Clear();
-            List<ReportAssociation> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<ReportAssociation>>(xml);
-            if (items != null)
-                AddRange(items);
+            WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, xml);
         }
         public string GetSerialization() { return WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this); }
     }

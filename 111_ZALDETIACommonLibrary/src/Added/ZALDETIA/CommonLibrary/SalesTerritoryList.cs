@@ -11,12 +11,9 @@ namespace ZALDETIA.CommonLibrary
         /// </summary>
         public void LoadSerialization(string xml)
         {
-            Clear();
-            List<SalesTerritory> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<SalesTerritory>>(xml);
-            if (items != null)
-                AddRange(items);
+            WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, xml);
         }
-        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<SalesTerritory> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<SalesTerritory>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
+        public void LoadBinarySerialization(byte[] data) { WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, data); }
         /// <summary>The same, from a reader over the bytes (RemotedDataAccessSQL.22): the rest of its stream.</summary>
         public void LoadBinarySerialization(WeltaRia.WebCommon.SerializationReader reader) { System.IO.MemoryStream rest = new System.IO.MemoryStream(); reader.BaseStream.CopyTo(rest); LoadBinarySerialization(rest.ToArray()); }
     }

@@ -8,10 +8,7 @@ namespace ZALDETIA.CommonLibrary
     {
         public void LoadBinarySerialization(byte[] data)
         {
-            Clear();
-            List<VersionRuleHistory> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<VersionRuleHistory>>(System.Text.Encoding.UTF8.GetString(data));
-            if (items != null)
-                AddRange(items);
+            WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, data);
         }
     }
 }

@@ -18,7 +18,7 @@ namespace ZALDETIA.CommonLibrary
         public bool ClientDefault { get; set; }
         public System.Collections.Generic.List<System.Guid> Clients { get; set; } = new System.Collections.Generic.List<System.Guid>();
         public bool EmailSubmitter { get; set; }
-        public byte[] GetBinarySerialization() { return System.Text.Encoding.UTF8.GetBytes(WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this)); }
+        public byte[] GetBinarySerialization() { return WeltaRia.WebCommon.XmlPropertySerialization.GetBinarySerialization(this); }
         public System.Collections.Generic.List<int> GroupIDs { get; set; } = new System.Collections.Generic.List<int>();
         public bool IsCustomProcessWF { get; set; }
         public void LoadBinarySerialization(byte[] data) { WeltaRia.WebCommon.XmlPropertySerialization.LoadInto(System.Text.Encoding.UTF8.GetString(data), this); }

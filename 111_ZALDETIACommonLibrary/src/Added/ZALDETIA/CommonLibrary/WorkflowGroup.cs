@@ -18,7 +18,7 @@ namespace ZALDETIA.CommonLibrary
         {
             WeltaRia.WebCommon.XmlPropertySerialization.LoadInto(xml, this);
         }
-        public byte[] GetBinarySerialization() { return System.Text.Encoding.UTF8.GetBytes(WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this)); }
+        public byte[] GetBinarySerialization() { return WeltaRia.WebCommon.XmlPropertySerialization.GetBinarySerialization(this); }
         public void LoadBinarySerialization(byte[] data) { WeltaRia.WebCommon.XmlPropertySerialization.LoadInto(System.Text.Encoding.UTF8.GetString(data), this); }
         public System.Drawing.Color Color { get; set; }
     }

@@ -11,10 +11,7 @@ namespace ZALDETIA.CommonLibrary
         /// </summary>
         public void LoadSerialization(string xml)
         {
-            Clear();
-            List<WorkflowStatus> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<WorkflowStatus>>(xml);
-            if (items != null)
-                AddRange(items);
+            WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, xml);
         }
         /// <summary>A copy to edit: new items with the same values, so the original list and its items stay as they are.</summary>
         public WorkflowStatusList Clone()
@@ -24,6 +21,6 @@ namespace ZALDETIA.CommonLibrary
                 copy.Add(new WorkflowStatus { StatusID = status.StatusID, StatusName = status.StatusName, StatusType = status.StatusType, StatusOrder = status.StatusOrder });
             return copy;
         }
-        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<WorkflowStatus> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<WorkflowStatus>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
+        public void LoadBinarySerialization(byte[] data) { WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, data); }
     }
 }

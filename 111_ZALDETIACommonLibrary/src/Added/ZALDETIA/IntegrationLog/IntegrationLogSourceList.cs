@@ -5,6 +5,6 @@ namespace ZALDETIA.IntegrationLog
 {
     public class IntegrationLogSourceList : List<IntegrationLogSource>
     {
-        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<IntegrationLogSource> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<IntegrationLogSource>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
+        public void LoadBinarySerialization(byte[] data) { WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, data); }
     }
 }

@@ -5,6 +5,6 @@ namespace ZALDETIA.IntegrationLog
 {
     public class ServerProcessingAuditDetailList : List<ServerProcessingAuditDetail>
     {
-        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<ServerProcessingAuditDetail> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<ServerProcessingAuditDetail>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
+        public void LoadBinarySerialization(byte[] data) { WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, data); }
     }
 }

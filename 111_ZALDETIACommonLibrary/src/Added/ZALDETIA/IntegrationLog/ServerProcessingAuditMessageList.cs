@@ -5,6 +5,6 @@ namespace ZALDETIA.IntegrationLog
 {
     public class ServerProcessingAuditMessageList : List<ServerProcessingAuditMessage>
     {
-        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<ServerProcessingAuditMessage> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<ServerProcessingAuditMessage>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
+        public void LoadBinarySerialization(byte[] data) { WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, data); }
     }
 }

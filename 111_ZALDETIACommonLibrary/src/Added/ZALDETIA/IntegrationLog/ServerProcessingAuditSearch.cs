@@ -5,7 +5,7 @@ namespace ZALDETIA.IntegrationLog
     {
         public System.DateTime CreationDateEnd { get; set; }
         public System.DateTime CreationDateStart { get; set; }
-        public byte[] GetBinarySerialization() { return System.Text.Encoding.UTF8.GetBytes(WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this)); }
+        public byte[] GetBinarySerialization() { return WeltaRia.WebCommon.XmlPropertySerialization.GetBinarySerialization(this); }
         public int LogType { get; set; }
         public int MaxRecords { get; set; }
         public string Message { get; set; }

@@ -1,9 +1,18 @@
 // StandardQuote: the dealer integration framework's quote, declared nowhere in the checkout; written from its callers
-// (055 ARemoteDataAccessSQL.LoadIntegrationQuoteInfo, 121 RemoteDataAccessSQL.106/107, 216).
+// (055 ARemoteDataAccessSQL.LoadIntegrationQuoteInfo, 121 RemoteDataAccessSQL.106/107, 216). Its XML form (GetSerialization,
+// the standard quote XML that 216 writes) is that of its public properties.
 namespace ZALDETIA.DealerIntegration.Framework
 {
     public class StandardQuote
     {
+        public string ApplicationName { get; set; }
+        public int ProjectID { get; set; }
+        public AdditionalFieldList QuoteCustomFields { get; set; } = new AdditionalFieldList();
+        public double TotalSalesTax { get; set; }
+        public double TotalFreightCharges { get; set; }
+        public double DealerGrandTotal { get; set; }
+        public double CustomerGrandTotal { get; set; }
+        public double TotalListPrice { get; set; }
         public AdditionalFieldList AdditionalFields { get; set; } = new AdditionalFieldList();
         public System.Guid ClientID { get; set; }
         public string ClientIntegrationID { get; set; }
@@ -35,5 +44,12 @@ namespace ZALDETIA.DealerIntegration.Framework
         public string TaxCode { get; set; }
         public System.Guid UserID { get; set; }
         public string UserName { get; set; }
+
+        public string GetSerialization()
+        {
+            System.IO.StringWriter writer = new System.IO.StringWriter();
+            new System.Xml.Serialization.XmlSerializer(typeof(StandardQuote)).Serialize(writer, this);
+            return writer.ToString();
+        }
     }
 }

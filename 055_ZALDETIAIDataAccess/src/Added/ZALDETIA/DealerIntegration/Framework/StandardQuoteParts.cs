@@ -1,5 +1,6 @@
 // The dealer integration framework's quote parts (line item masters, line items, payments, additional fields), declared
-// nowhere in the checkout; written from their callers (121 RemoteDataAccessSQL.106/107 fill them for StandardQuote).
+// nowhere in the checkout; written from their callers (121 RemoteDataAccessSQL.106/107 fill them for StandardQuote; 216's
+// quote processor fills them with its totals, custom fields, installation charges and line item options).
 using System.Collections.Generic;
 
 namespace ZALDETIA.DealerIntegration.Framework
@@ -16,6 +17,16 @@ namespace ZALDETIA.DealerIntegration.Framework
         public double Quantity { get; set; }
         public byte[] SerializedDrawingPrimesNative { get; set; }
         public byte[] UnitConfigurationNative { get; set; }
+        public double TotalDealerPrice { get; set; }
+        public double TotalExtendedDealerPrice { get; set; }
+        public double TotalCustomerPrice { get; set; }
+        public double TotalExtendedCustomerPrice { get; set; }
+        public double TotalListPrice { get; set; }
+        public decimal InstallationChargeDealerTotal { get; set; }
+        public decimal InstallationChargeCustomerTotal { get; set; }
+        public int BrandID { get; set; }
+        public string BrandBackendName { get; set; }
+        public string BrandDisplayName { get; set; }
     }
 
     public class StandardLineItemMasterList : List<StandardLineItemMaster>
@@ -68,6 +79,65 @@ namespace ZALDETIA.DealerIntegration.Framework
         public double Tax2 { get; set; }
         public double Tax3 { get; set; }
         public double Tax4 { get; set; }
+        public AdditionalFieldList LineItemCustomFields { get; set; } = new AdditionalFieldList();
+        public AdditionalFieldList LineItemExtraDataFields { get; set; } = new AdditionalFieldList();
+        public List<LineItemOptionsDatum> LineItemOptions { get; set; } = new List<LineItemOptionsDatum>();
+        public List<StandardInstallationCharge> InstallationCharges { get; set; } = new List<StandardInstallationCharge>();
+        public StandardLineItemList ChildLineItems { get; set; } = new StandardLineItemList();
+
+        /// <summary>The extra data's XML (ExtraDataNative unzipped).</summary>
+        public string ExtraDataXML
+        {
+            get { return ZALDETIA.CommonLibrary.Zip.UnZipData(ExtraDataNative); }
+        }
+    }
+
+    /// <summary>A line's installation charge, with its totals.</summary>
+    public class StandardInstallationCharge
+    {
+        public string Name { get; set; }
+        public double TotalDealerPrice { get; set; }
+        public double DealerExtendedPrice { get; set; }
+        public double TotalCustomerPrice { get; set; }
+        public double CustomerExtendedPrice { get; set; }
+        public int CustomerChargeType { get; set; }
+        public int DealerTaxSelection { get; set; }
+    }
+
+    /// <summary>One question and answer of a window of the line (line item options): where it stands and its names.</summary>
+    public class LineItemOptionsDatum
+    {
+        public LineItemOptionsDatum()
+        {
+        }
+
+        public LineItemOptionsDatum(int windowSetNumber, int windowNumber, int glassNumber, string question, string answer, int grilleBarNumber,
+            int mullNumber, int subUnitNumber, bool? answerVisible, string questionBackendName, string answerBackendName)
+        {
+            WindowSetNumber = windowSetNumber;
+            WindowNumber = windowNumber;
+            GlassNumber = glassNumber;
+            Question = question;
+            Answer = answer;
+            GrilleBarNumber = grilleBarNumber;
+            MullNumber = mullNumber;
+            SubUnitNumber = subUnitNumber;
+            AnswerVisible = answerVisible;
+            QuestionBackendName = questionBackendName;
+            AnswerBackendName = answerBackendName;
+        }
+
+        public int WindowSetNumber { get; set; }
+        public int WindowNumber { get; set; }
+        public int GlassNumber { get; set; }
+        public string Question { get; set; }
+        public string Answer { get; set; }
+        public int GrilleBarNumber { get; set; }
+        public int MullNumber { get; set; }
+        public int SubUnitNumber { get; set; }
+        public bool? AnswerVisible { get; set; }
+        public string QuestionBackendName { get; set; }
+        public string AnswerBackendName { get; set; }
     }
 
     public class StandardLineItemList : List<StandardLineItem>
@@ -93,6 +163,8 @@ namespace ZALDETIA.DealerIntegration.Framework
     {
         public string FieldName { get; set; }
         public string Value { get; set; }
+        public bool IsXML { get; set; }
+        public System.Xml.XmlNode XMLValue { get; set; }
     }
 
     public class AdditionalFieldList : List<AdditionalField>

@@ -5,6 +5,6 @@ namespace ZALDETIA.CommonLibrary.AdvancedSearch
 {
     public class QuoteSearchResultList : List<QuoteSearchResult>
     {
-        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<QuoteSearchResult> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<QuoteSearchResult>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
+        public void LoadBinarySerialization(byte[] data) { WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, data); }
     }
 }

@@ -4,7 +4,7 @@ namespace ZALDETIA.CommonLibrary.AdvancedSearch
     public class SqlSearchParameters
     {
         public bool AllowParallelism { get; set; }
-        public byte[] GetBinarySerialization() { return System.Text.Encoding.UTF8.GetBytes(WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this)); }
+        public byte[] GetBinarySerialization() { return WeltaRia.WebCommon.XmlPropertySerialization.GetBinarySerialization(this); }
         public bool ImportAllQuotes { get; set; }
         public int MaxNumberOfResults { get; set; }
         public string OrderByClause { get; set; }

@@ -248,12 +248,10 @@ namespace ZALDETIA.CommonLibrary.CentralizedProductFiltering
         public void LoadBinarySerialization(byte[] data)
         {
             Clear();
-            string xml = WeltaRia.WebCommon.XmlPropertySerialization.FromBinary(data);
-            if (xml == null)
+            XmlElement root = WeltaRia.WebCommon.XmlPropertySerialization.LoadDocument(data);
+            if (root == null)
                 return;
-            XmlDocument document = new XmlDocument();
-            document.LoadXml(xml);
-            foreach (XmlNode node in document.DocumentElement.ChildNodes)
+            foreach (XmlNode node in root.ChildNodes)
             {
                 CentralizedProductFilterRuleSet set = new CentralizedProductFilterRuleSet();
                 set.LoadSerialization(node);

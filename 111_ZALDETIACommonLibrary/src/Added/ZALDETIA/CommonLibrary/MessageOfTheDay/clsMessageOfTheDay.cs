@@ -19,6 +19,6 @@ namespace ZALDETIA.CommonLibrary.MessageOfTheDay
         public List<int> Brands { get; set; } = new List<int>();
         /// <summary>Keyed by the message's ID: the applications (ID, name) it is shown in.</summary>
         public Dictionary<Guid, Dictionary<Guid, string>> MessagesToApplications { get; } = new Dictionary<Guid, Dictionary<Guid, string>>();
-        public byte[] GetBinarySerialization() { return System.Text.Encoding.UTF8.GetBytes(WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this)); }
+        public byte[] GetBinarySerialization() { return WeltaRia.WebCommon.XmlPropertySerialization.GetBinarySerialization(this); }
     }
 }

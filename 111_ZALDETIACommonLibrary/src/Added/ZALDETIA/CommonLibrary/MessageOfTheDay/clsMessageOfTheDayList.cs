@@ -11,12 +11,9 @@ namespace ZALDETIA.CommonLibrary.MessageOfTheDay
         /// </summary>
         public void LoadSerialization(string xml)
         {
-            Clear();
-            List<clsMessageOfTheDay> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<List<clsMessageOfTheDay>>(xml);
-            if (items != null)
-                AddRange(items);
+            WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, xml);
         }
-        public byte[] GetBinarySerialization() { return System.Text.Encoding.UTF8.GetBytes(WeltaRia.WebCommon.XmlPropertySerialization.GetSerialization(this)); }
-        public void LoadBinarySerialization(byte[] data) { Clear(); System.Collections.Generic.List<clsMessageOfTheDay> items = WeltaRia.WebCommon.XmlPropertySerialization.LoadSerialization<System.Collections.Generic.List<clsMessageOfTheDay>>(System.Text.Encoding.UTF8.GetString(data)); if (items != null) AddRange(items); }
+        public byte[] GetBinarySerialization() { return WeltaRia.WebCommon.XmlPropertySerialization.GetBinarySerialization(this); }
+        public void LoadBinarySerialization(byte[] data) { WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, data); }
     }
 }

@@ -1,0 +1,11 @@
+namespace DorroTo.RenderControl.Primes
+{
+    /// <summary>
+    /// The dash of a drawn line, as the PK dimension components pass it for a line's style (DrawLine's ls):
+    /// Solid is the default style, 0. Missing from the first commit; written from its callers.
+    /// </summary>
+    public enum DashType : short
+    {
+        Solid = 0
+    }
+}

@@ -1,0 +1,160 @@
+// The stand-in's answers to the client's login synchronisation (SecureServices.asmx): the user's record, its time stamps
+// and the data the sync copies into the local database. In SERVERFOLDER, each optional (without it the answer is empty, as
+// the service's is when it holds no data): users/NAME.xml: the user's record, one element a field of the service's user
+// data (SecurityXML, GroupID, CompanyName, ...); clients/NAME.xml: the user's clients as the client reads them (a root
+// element, one child a client: clientid, clientname, billname, ..., clientaddresses); sync/Groups.xml: the security groups
+// (Group elements: GroupID, Name, Description, SecurityLevel, SecurityXML), a user is given its own group;
+// sync/ClientsToReports.xml, sync/ReportAssociations.xml: the reports' clients and client associations;
+// sync/DeferredConversionDataList.xml, sync/SalesTerritoryList.xml: those lists in their serialized form;
+// sync/BrandsData.xml, sync/EnvironmentInfoData.xml, sync/MarginSettingsData.xml: the brands (CPBrands), the environment's
+// ParadigmID and the system margins (MinPct, MaxPct, MinAmt, MaxAmt), a section element each; sync/AttributeSignOffDisclaimer.txt:
+// the attribute sign-off disclaimer; sync/QuotePrintHeaders.xml, sync/MessageOfTheDay.xml: their file times are when
+// those last changed; sync/CATEGORY.xml: the login synchronisation categories that hold data (the calls of those categories
+// are not served yet). machines.txt: the machine ids the server gave out ("id hash name" a line), written here.
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.IO.Compression;
+using System.Linq;
+using System.Text;
+using System.Xml.Linq;
+using WeltaRia.WebCommon;
+
+namespace AutoloaderServices
+{
+    public static partial class Program
+    {
+        private static void AddSyncHandlers()
+        {
+            Handlers.Add("GetServerTimeStamp", a => new object[] { "Success", "timestamp", DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") });
+            Handlers.Add("GetUserLastUpdate", a => new object[] { "Success", "lastupdate", UserLastUpdate(UserName(new Guid(a["userid"]))) });
+            Handlers.Add("FillUserData", FillUserData);
+            Handlers.Add("GetUserCacheOptions", a => new object[] { "Success", "cacheOptions", "" });
+            Handlers.Add("GetUserGroups", a => new object[] { "Success", "gl", Records("Groups.xml")
+                .Where(g => (string)g.Element("GroupID") == UserField(UserName(new Guid(a["UserID"])), "GroupID")) });
+            // The configurators' preferences and global changes: the server keeps none.
+            Handlers.Add("GetPreferencesGlobalChanges2", a => new object[] { "Success", "Configurators", new string[0], "PreferencesXML", new string[0],
+                "GlobalChangesXML", new string[0], "GlobalSeriesChangesXML", new string[0], "PreferencesLastUpdated", new string[0],
+                "GlobalChangesLastUpdated", new string[0], "GlobalSeriesChangesLastUpdated", new string[0] });
+            // Which reports each client may print, and which reports have client associations (compressed).
+            Handlers.Add("GetClientsToReports", a => new object[] { "Success", "ReportXML", Compressed(ServerData("sync/ClientsToReports.xml", "<ClientsToReports />")) });
+            Handlers.Add("GetClientsToReportsAssociationSetting", a => new object[] { "Success", "sXML", Compressed(ServerData("sync/ReportAssociations.xml", "")) });
+            // The categories of data the server holds for the sync: those with a file of their name in sync/.
+            Handlers.Add("GetLoginSynchronizationCategories2", a => new object[] { "Success", "CategoriesToSynchronize",
+                Enum.GetValues(typeof(LoginSynchronizationCategories)).Cast<LoginSynchronizationCategories>()
+                    .Where(c => File.Exists(Path.Combine(s_sFolder, "sync", c + ".xml"))).Sum(c => (long)c) });
+            // The user's clients (all, or the one asked for), as the client's FillClients reads them, compressed.
+            Handlers.Add("GetClientsForUser2", a => new object[] { "Success", "serializedClients", Compressed(UserClients(UserName(new Guid(a["UserID"])), new Guid(a["ClientID"]))) });
+            // The brands, the environment's id and the system margin settings, each section from its file of sync/, empty without it.
+            Handlers.Add("GetMiscData", a => new object[] { "Success", "output", new XElement("MiscData",
+                new[] { "BrandsData", "EnvironmentInfoData", "MarginSettingsData" }.Select(n => new XElement(n, Records(n + ".xml")))).ToString() });
+            // The lists and texts the sync reads in their own serialized form, a file of sync/ each, empty without it.
+            Handlers.Add("GetDeferredConversionData", a => new object[] { "Success", "sXML", ServerData("sync/DeferredConversionDataList.xml", "<DeferredConversionDataList />") });
+            Handlers.Add("GetAttributeSignOffDisclaimer", a => new object[] { "Success", "data", Compressed(ServerData("sync/AttributeSignOffDisclaimer.txt", "")) });
+            Handlers.Add("GetSalesTerritoriesForUser", a => new object[] { "Success", "data", Compressed(ServerData("sync/SalesTerritoryList.xml", "")) });
+            Handlers.Add("AuthenticateMachineID", AuthenticateMachineID);
+            // When the server's print headers and messages of the day last changed: their files' times, none without them.
+            Handlers.Add("GetUserQuotePrintHeaderLastUpdate", a => new object[] { "Success", "lastupdate", FileTime("sync/QuotePrintHeaders.xml") });
+            Handlers.Add("GetLastMsgOfTheDayUpdated", a => new object[] { "Success", "lastMsgOfTheDayUpdated", FileTime("sync/MessageOfTheDay.xml") });
+        }
+
+        private static string UserName(Guid gUserID)
+        {
+            return Lines("users.txt").Select(l => l.Split(' ')[0]).FirstOrDefault(n => UserId(n) == gUserID);
+        }
+
+        private static string UserFile(string sUser)
+        {
+            return Path.Combine(s_sFolder, "users", sUser + ".xml");
+        }
+
+        /// <summary>A user's data last changed when the server's users or the user's own record did.</summary>
+        private static DateTime UserLastUpdate(string sUser)
+        {
+            DateTime dtUsers = File.GetLastWriteTime(Path.Combine(s_sFolder, "users.txt"));
+            DateTime dtUser = File.Exists(UserFile(sUser)) ? File.GetLastWriteTime(UserFile(sUser)) : DateTime.MinValue;
+            DateTime dtLast = dtUsers > dtUser ? dtUsers : dtUser;
+            return dtLast.AddTicks(-(dtLast.Ticks % TimeSpan.TicksPerSecond));
+        }
+
+        /// <summary>A record of the server's data as the service sends it: its fields in the service's namespace.</summary>
+        private static XElement Namespaced(XElement oRecord)
+        {
+            return new XElement(Tns + oRecord.Name.LocalName, oRecord.HasElements ? (object)oRecord.Elements().Select(Namespaced) : oRecord.Value);
+        }
+
+        /// <summary>The records of a file of sync/ (an element a record, one child a field), none without the file.</summary>
+        private static IEnumerable<XElement> Records(string sFile)
+        {
+            string sPath = Path.Combine(s_sFolder, "sync", sFile);
+            return File.Exists(sPath) ? XDocument.Load(sPath).Root.Elements() : Enumerable.Empty<XElement>();
+        }
+
+        private static string UserField(string sUser, string sField)
+        {
+            return File.Exists(UserFile(sUser)) ? (string)XDocument.Load(UserFile(sUser)).Root.Element(sField) : null;
+        }
+
+        /// <summary>Text as the service compresses it: UTF-8 (with its byte order mark), deflated, in base 64.</summary>
+        private static string Compressed(string sText)
+        {
+            MemoryStream oBuffer = new MemoryStream();
+            using (DeflateStream oDeflate = new DeflateStream(oBuffer, CompressionMode.Compress))
+            {
+                byte[] aText = new UTF8Encoding(true).GetPreamble().Concat(Encoding.UTF8.GetBytes(sText)).ToArray();
+                oDeflate.Write(aText, 0, aText.Length);
+            }
+            return Convert.ToBase64String(oBuffer.ToArray());
+        }
+
+        private static DateTime FileTime(string sFile)
+        {
+            string sPath = Path.Combine(s_sFolder, sFile);
+            if (!File.Exists(sPath))
+                return DateTime.MinValue;
+            DateTime dtLast = File.GetLastWriteTime(sPath);
+            return dtLast.AddTicks(-(dtLast.Ticks % TimeSpan.TicksPerSecond));
+        }
+
+        /// <summary>The clients of clients/USER.xml (a root element, one child a client), only the one with the given id unless it is empty.</summary>
+        private static string UserClients(string sUser, Guid gClientID)
+        {
+            string sPath = Path.Combine(s_sFolder, "clients", sUser + ".xml");
+            XElement oClients = File.Exists(sPath) ? XDocument.Load(sPath).Root : new XElement("Clients");
+            oClients.Elements().Where(c => gClientID != Guid.Empty && new Guid((string)c.Element("clientid")) != gClientID).Remove();
+            return oClients.ToString();
+        }
+
+        /// <summary>
+        /// The machine's id as the server keeps it in machines.txt ("id hash name" a line): the client's own when the server
+        /// knows it, else the one of that machine name and database path, else a new one, written there.
+        /// </summary>
+        private static object[] AuthenticateMachineID(Dictionary<string, string> a)
+        {
+            string[][] aMachines = Lines("machines.txt").Select(l => l.Split(new[] { ' ' }, 3)).ToArray();
+            string[] aKnown = aMachines.FirstOrDefault(m => new Guid(m[0]) == new Guid(a["machineIDFromClient"]))
+                ?? aMachines.FirstOrDefault(m => m[1] == a["mdbPathHash"] && m[2] == a["machineName"]);
+            if (aKnown == null)
+            {
+                aKnown = new[] { Guid.NewGuid().ToString(), a["mdbPathHash"], a["machineName"] };
+                File.AppendAllText(Path.Combine(s_sFolder, "machines.txt"), string.Join(" ", aKnown) + Environment.NewLine);
+            }
+            return new object[] { "Success", "machineIDServerStored", new Guid(aKnown[0]) };
+        }
+
+        /// <summary>The user's record: its id, name and time stamp, and the fields of its file.</summary>
+        private static object[] FillUserData(Dictionary<string, string> a)
+        {
+            string sUser = a["UserName"];
+            if (!Lines("users.txt").Any(l => l.Split(' ')[0] == sUser))
+                return new object[] { "BadUserNameOrPassword" };
+            List<object> oFields = new List<object> { "UserID", UserId(sUser), "UserName", sUser, "Password", a["Password"],
+                "LastUpdate", UserLastUpdate(sUser), "PasswordExpirationDate", DateTime.Today.AddYears(1),
+                "LicenseKeys", new string[0], "LicenseValues", new string[0] };
+            if (File.Exists(UserFile(sUser)))
+                foreach (XElement oField in XDocument.Load(UserFile(sUser)).Root.Elements())
+                    oFields.AddRange(new object[] { oField.Name.LocalName, oField.Value });
+            return new object[] { "Success", "userobj", oFields.ToArray() };
+        }
+    }
+}

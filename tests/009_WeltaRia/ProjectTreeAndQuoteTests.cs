@@ -1,0 +1,212 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using Xunit;
+using WeltaRia;
+using ZALDETIA.ApplicationConfiguration;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.CommonLibrary;
+using ZALDETIA.CommonLibrary.Quotation;
+using ZALDETIA.CommonLibrary.Security;
+using ZALDETIA.User;
+
+namespace Suite.Tests
+{
+    // The main window's project list (ProjectControl with its project tree, as Form1 drives it) and its quotes, on the local
+    // database the application object makes in a new folder.
+    public class ProjectTreeAndQuoteTests
+    {
+        private static clsApplicationObject CreateApp(string dir, Guid userID, string settings = "")
+        {
+            new Encryption().Encrypt("<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:1/\"/>" + settings + "</CONFIGURATION>", Path.Combine(dir, "Paradigm.config.enc"));
+            File.WriteAllText(Path.Combine(dir, "paradigmIP.config"), "<CONFIGURATION/>");
+            var app = new clsApplicationObject(new ApplicationObjectCreationParams { AppPath = dir, AppConfig = new clsApplicationConfiguration(dir), User = new clsUser { UserID = userID } });
+            app.LocalDataAccess.UserID = userID;
+            app.DataAccess = app.LocalDataAccess;   // a dealer works on the local data (CenterpointMain's RunMainForm)
+            return app;
+        }
+
+        private static readonly Guid DealerClientID = Guid.NewGuid();
+
+        // The user's client (the login's synchronisation writes it), which the new quote window gives the quote: the list shows
+        // the quotes of the user's clients.
+        private static clsApplicationObject CreateAppWithClient(string dir, Guid userID, string settings = "")
+        {
+            clsApplicationObject app = CreateApp(dir, userID, settings);
+            app.LocalDataAccess.InsertUsersToClientsRecord(userID, DealerClientID);
+            return app;
+        }
+
+        // A quote as File > New > New quote makes it (Current_NewQuote) and Save stores it (Form_SaveQuoteThread).
+        private static clsQuotation SaveNewQuote(clsApplicationObject app, SimpleQuoteOperations sqo, string project, string name)
+        {
+            PersonalInfoTag tag;
+            tag.gUserID = app.User.UserID;
+            tag.gMachineID = app.User.MachineID;
+            var quote = new clsQuotation(tag) { QuotationName = name, ProjectName = project, ClientID = DealerClientID };
+            Assert.True(sqo.SaveQuote(quote, true, true));
+            return quote;
+        }
+
+        private static ProjectControl ShowProjectControl(Form form, clsApplicationObject app, SimpleQuoteOperations sqo)
+        {
+            var pc = new ProjectControl { Dock = DockStyle.Fill };
+            form.Controls.Add(pc);
+            form.Show();
+            pc.Initialize(app, sqo, false, false, new WeltaRia.ProgrammingPoints.ProgrammingPoints());
+            return pc;
+        }
+
+        private static TreeView TreeOf(Control c)
+        {
+            if (c is TreeView) return (TreeView)c;
+            foreach (Control child in c.Controls)
+            {
+                TreeView t = TreeOf(child);
+                if (t != null) return t;
+            }
+            return null;
+        }
+
+        // File > New > New project adds a project to the list; renaming a project renames its quotes (the open ones through
+        // RenameProject, the others in the local database); a list built anew shows the made project again (it is kept in the
+        // user's preferences, ProjectsXML, which the main window stores when it closes).
+        [Fact]
+        public void NewProject_IsListed_ARenamedProjectRenamesItsQuotes_AndANewListShowsItAgain()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "pct-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            Guid userID = Guid.NewGuid();
+            clsApplicationObject app = CreateAppWithClient(dir, userID);
+            var sqo = new SimpleQuoteOperations(app);
+            clsQuotation quote = SaveNewQuote(app, sqo, "Smith", "Kitchen");
+            var renamed = new List<Guid>();
+            using (var form = new Form())
+            {
+                ProjectControl pc = ShowProjectControl(form, app, sqo);
+                pc.RenameProject += (id, name) => renamed.Add(id);
+                Assert.Contains("Smith", pc.Projects.Cast<string>());
+
+                pc.NewProject();
+                Assert.Contains("Project", pc.Projects.Cast<string>());
+
+                TreeNode smith = TreeOf(pc).Nodes.Cast<TreeNode>().First(n => n.Text == "Smith");
+                Assert.Equal("Kitchen", smith.Nodes[0].Text);
+                smith.BeginEdit();
+                TreeOf(pc).Controls.OfType<TextBox>().First().Text = "Smith & Sons";
+                smith.EndEdit(false);
+
+                Assert.Equal(new[] { quote.QuotationID }, renamed);
+                Assert.Contains("Smith & Sons", pc.Projects.Cast<string>());
+                Assert.DoesNotContain("Smith", pc.Projects.Cast<string>());
+                Assert.Equal("Smith & Sons", sqo.LoadQuote(quote.QuotationID, false, false, app.AppConfig.ApplicationName, false).ProjectName);
+            }
+            using (var form = new Form())
+            {
+                ProjectControl pc = ShowProjectControl(form, app, sqo);
+                Assert.Equal(new[] { "Project", "Smith & Sons" }, pc.Projects.Cast<string>().OrderBy(p => p));
+            }
+        }
+
+        // A quote whose child quotes are not on this computer can be expanded: expanding it asks the main window for them
+        // (LoadChildQuotesForTree, which offers to import them) instead of showing an empty branch.
+        [Fact]
+        public void ExpandingAQuoteWhoseChildQuotesAreNotLocal_AsksForThem()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "pct-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            clsApplicationObject app = CreateAppWithClient(dir, Guid.NewGuid());
+            var sqo = new SimpleQuoteOperations(app);
+            PersonalInfoTag tag;
+            tag.gUserID = app.User.UserID;
+            tag.gMachineID = app.User.MachineID;
+            var parent = new clsQuotation(tag) { QuotationName = "Order", ProjectName = "Lee", ClientID = DealerClientID };
+            parent.ChildQuotes.Add(new QuoteRelationShip { ParentID = parent.QuotationID, ChildID = Guid.NewGuid() });
+            Assert.True(sqo.SaveQuote(parent, true, true));
+            var asked = new List<Guid>();
+            using (var form = new Form())
+            {
+                ProjectControl pc = ShowProjectControl(form, app, sqo);
+                pc.LoadChildQuotesForTree += id => asked.Add(id);
+                TreeNode order = TreeOf(pc).Nodes.Cast<TreeNode>().First(n => n.Text == "Lee").Nodes[0];
+                order.Expand();
+                Assert.Equal(new[] { parent.QuotationID }, asked);
+                Assert.False(order.IsExpanded);
+            }
+        }
+
+        // A download folder the configuration shows (the quote shells): at login the tree asks the main window to download its
+        // quotes, the quotes downloaded for it show under the folder, and logging off cancels the update while it runs.
+        [Fact]
+        public void QuoteShellFolder_IsUpdatedAtLogin_ShowsItsQuotes_AndItsRunningUpdateIsCancelled()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "pct-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            clsApplicationObject app = CreateAppWithClient(dir, Guid.NewGuid(), "<config ShowQuoteShellFolder=\"true\"/>");
+            var sqo = new SimpleQuoteOperations(app);
+            clsQuotation shell = SaveNewQuote(app, sqo, "Brown", "Bay window");
+            var started = new List<bool>();
+            var cancelled = new List<ReasonForLocalDownloadMessage>();
+            using (var form = new Form())
+            {
+                ProjectControl pc = ShowProjectControl(form, app, sqo);
+                pc.UpdateQuoteShellFolder += onLogin => { started.Add(onLogin); return true; };
+                pc.CancelProjectFolderUpdate += folder => cancelled.Add(folder);
+
+                pc.UpdateQuoteShellFolderOnLogin();
+                pc.MarkAsDownloadedForFolder(shell.QuotationID, ReasonForLocalDownloadMessage.QuoteShell);
+                pc.UpdateMe();
+
+                Assert.Equal(new[] { true }, started);
+                TreeNode folder = TreeOf(pc).Nodes.Cast<TreeNode>().First(n => n.Text == ReasonForLocalDownloadMessage.QuoteShell.ToString());
+                Assert.Equal("Bay window", folder.Nodes[0].Text);
+                Assert.True(pc.CancelAllProjectFolderUpdates());
+                Assert.True(pc.CancelAllProjectFolderUpdates());
+                Assert.Equal(ReasonForLocalDownloadMessage.QuoteShell, Assert.Single(cancelled));
+            }
+        }
+
+        // File > New > Contact: the contact the edit window gives is stored in the local database (clsContacts.Save) and
+        // loads back.
+        [Fact]
+        public void NewContact_IsStoredLocally_AndLoadsBack()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "pct-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            var contacts = new ZALDETIA.Contacts.clsContacts(new WeltaRia.ProgrammingPoints.ProgrammingPoints(), CreateApp(dir, Guid.NewGuid()));
+            var contact = new ClientsStruct { ShipName = "Ann Lee", ShipCity = "Dover" };
+
+            Assert.True(contacts.Save(ref contact, false, true));
+
+            var loaded = new ClientsStruct();
+            Assert.True(contacts.Load(contacts.GetContactID("Ann Lee"), ref loaded, false));
+            Assert.Equal("Dover", loaded.ShipCity);
+        }
+
+        // A new quote saved to the local database is listed under its project and, after a restart (a new application
+        // object on the same folder), loads back with its names.
+        [Fact]
+        public void NewQuote_SavedLocally_IsListed_AndLoadsBackAfterARestart()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "pct-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            Guid userID = Guid.NewGuid();
+            clsApplicationObject app = CreateAppWithClient(dir, userID);
+            clsQuotation quote = SaveNewQuote(app, new SimpleQuoteOperations(app), "Jones", "Porch doors");
+            app.LocalDataAccess.Dispose();
+
+            clsApplicationObject restarted = CreateApp(dir, userID);
+            var sqo = new SimpleQuoteOperations(restarted);
+            clsQuotation loaded = sqo.LoadQuote(quote.QuotationID, true, false, restarted.AppConfig.ApplicationName, false);
+            Assert.Equal("Porch doors", loaded.QuotationName);
+            Assert.Equal("Jones", loaded.ProjectName);
+            using (var form = new Form())
+            {
+                ProjectControl pc = ShowProjectControl(form, restarted, sqo);
+                Assert.Equal("Porch doors", TreeOf(pc).Nodes.Cast<TreeNode>().First(n => n.Text == "Jones").Nodes[0].Text);
+            }
+        }
+    }
+}
