@@ -71,10 +71,8 @@ namespace AutoloaderServices
         /// <summary>A user's data last changed when the server's users or the user's own record did.</summary>
         private static DateTime UserLastUpdate(string sUser)
         {
-            DateTime dtUsers = File.GetLastWriteTime(Path.Combine(s_sFolder, "users.txt"));
-            DateTime dtUser = File.Exists(UserFile(sUser)) ? File.GetLastWriteTime(UserFile(sUser)) : DateTime.MinValue;
-            DateTime dtLast = dtUsers > dtUser ? dtUsers : dtUser;
-            return dtLast.AddTicks(-(dtLast.Ticks % TimeSpan.TicksPerSecond));
+            DateTime dtUsers = FileTime("users.txt"), dtUser = FileTime(Path.Combine("users", sUser + ".xml"));
+            return dtUsers > dtUser ? dtUsers : dtUser;
         }
 
         /// <summary>A record of the server's data as the service sends it: its fields in the service's namespace.</summary>
