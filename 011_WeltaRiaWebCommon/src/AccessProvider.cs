@@ -19,7 +19,7 @@ namespace WeltaRia.WebCommon
 		Autoloader = 7,
 		Upgrader = 8,
         CacheManager = 9,
-        B5 = 10, PAR = 11, PM3 = 12, ADT = 13, AdvancedPackage = 14, StandardPackage = 15, WHIT = 16, PKVendor = 17, VendorManager = 18,
+        B5 = 10, PAR = 11, PM3 = 12, ADT = 13, AdvancedPackage = CenterPoint, StandardPackage = 15, WHIT = 16, PKVendor = 17, VendorManager = 18,
         Calnovio = CalnoVio,
         Centerpoint = CenterPoint,
 		// Named by 009 (Form1).

@@ -31,7 +31,7 @@ namespace ZALDETIA.AutoloaderLib
         public const string CENTERPOINT_DB_SQLCE_BLANK = "\\BlankCenterpoint.sdf";
         public const string CENTERPOINT_DB_TEMP_SQLCE = "\\Centerpoint-temp.sdf";
         public const string CENTERPOINT_DB_ACCESS = "\\Centerpoint.mdb";
-        public const string CENTERPOINT_DB_SQLITE = "\\Centerpoint.db3";
+        public const string CENTERPOINT_DB_SQLITE = "\\centerpoint.db3";
         public const string CENTERPOINT_DB_ACCESS_BACKUP = "\\Centerpoint.bak";
         public const string CENTERPOINT_DB_ACCESS_BACKUP_PASSWORD = "";
         public const string CENTERPOINT_DB_PASSWORD_FILE = "\\Centerpoint.pwd";

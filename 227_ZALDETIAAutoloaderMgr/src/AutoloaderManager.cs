@@ -57,8 +57,7 @@ namespace ZALDETIA.AutoloaderMgr
             complete = true;
             switch (exitCode)
             {
-                case 0: // updates applied: the local data is synchronized after login
-                    return AutoloaderAction.SkipDb;
+                case 0: // updates applied: the login goes on and synchronizes the local data
                 case 5: // no updates available
                 case 6: // postponed or cancelled by the user
                     return AutoloaderAction.SkipAll;

@@ -12,7 +12,9 @@
 // CheckDatabaseUpdate.xml, CheckBrandedDatabaseUpdate.xml, CheckSqlToAccessUpdate2.xml: the database updates offered,
 // as those calls return them; installs.xml: the applications to install; a file named "throttled": downloads are
 // throttled; a file named "updating": the server is being updated and allows no downloads. The server keeps no local
-// database password. records.log: what the client reports of its runs, and eula.txt:
+// database password. The reporting database (a client's "\Reporting.mdb", zipped): Reporting.db3 and reporting.txt (its
+// password), made here on the first request from Reporting.sql beside this program, its version that of
+// reportingversion.txt. records.log: what the client reports of its runs, and eula.txt:
 // the licence agreement version each user accepted, written here.
 // Each request is logged to stdout; a method it does not serve gets a SOAP fault.
 using System;
@@ -133,6 +135,7 @@ namespace AutoloaderServices
             { "GetAutoloaderThrottleSettings", a => new object[] { null, "iMaxSimultaneousConnections", 0, "sEmail", "", "sProfile", "",
                 "bIsThrottled", File.Exists(Path.Combine(s_sFolder, "throttled")) } },
             { "GetCenterpointDBPassword", a => new object[] { "DataNotFoundInDatabase", "Password", "" } },
+            { "GetReportingDBPassword", a => new object[] { "Success", "Password", ReportingPassword() } },
             { "GetTotalFileChunk", a => new object[] { File.Exists(ReleaseFile(a["filename"])) ? "Success" : "FileNotFound", "totalChunk", 1 } },
             { "GetFileChunkNCompress3", a => {
                 // A file goes whole, as one chunk, gzipped.
@@ -140,6 +143,8 @@ namespace AutoloaderServices
                 using (Stream oFile = File.OpenRead(ReleaseFile(a["fileName"])), oZip = new GZipStream(oZipped, CompressionMode.Compress))
                     oFile.CopyTo(oZip);
                 return new object[] { oZipped.ToArray(), "FileZipType", 2 }; } },
+            // A chunk of a zipped file ("\\FILE\\VERSION\\NAME.zip.CHUNK"): the zip goes whole, as chunk 1.
+            { "GetFileChunkNZip", a => new object[] { File.ReadAllBytes(ReleaseFile(a["fileName"])) } },
             { "GetRequiredDotNetVersions", a => new object[] { "Success", "VersionData", ServerData("DotNetVersions.xml", "<DotNetVersionDataList />") } },
             // The licence agreement's version each user accepted (the user management service): eula.txt, "userid version" a line.
             { "GetEULAAcceptedVersion", a => new object[] { "Success", "acceptedVersion", Lines("eula.txt").Select(l => l.Split(' '))
@@ -175,9 +180,14 @@ namespace AutoloaderServices
             return File.Exists(sPath) ? File.ReadAllText(sPath) : sEmpty;
         }
 
-        /// <summary>The file of release/ that a client names: "\\sub\\a.dll", after a "|" the name it caches it under.</summary>
+        /// <summary>
+        /// The file of release/ that a client names: "\\sub\\a.dll", after a "|" the name it caches it under; the reporting
+        /// database by its name ("\\Reporting.mdb", with "\\VERSION" after it when versioned).
+        /// </summary>
         private static string ReleaseFile(string sName)
         {
+            if (sName.Split('|')[0].Split('\\').Contains("Reporting.mdb", StringComparer.OrdinalIgnoreCase))
+                return ReportingDatabase();
             return Path.Combine(s_sFolder, "release", sName.Split('|')[0].TrimStart('\\').Replace('\\', '/'));
         }
 
@@ -220,13 +230,21 @@ namespace AutoloaderServices
                 return string.Concat(MD5.Create().ComputeHash(oStream).Select(b => b.ToString("x2")));
         }
 
-        /// <summary>Tells the client which version of each service this server speaks: the first of both.</summary>
+        private static string FirstLine(string sFile)
+        {
+            return File.Exists(sFile) ? File.ReadLines(sFile).FirstOrDefault() : null;
+        }
+
+        /// <summary>
+        /// Tells the client which version of each service this server speaks, the first of both, and the release's
+        /// application versions (its FENMERO_App.ver and FENMERO_CustomApp.ver; none when it holds none).
+        /// </summary>
         private static string VersioningOutput()
         {
             return new XElement("VersioningInitializationOutput", new XAttribute("version", 1),
                 new XElement("VersioningEnabled", "true"),
-                new XElement("ServerVersion", "1.0.0.0"),
-                new XElement("ServerCustomVersion", "0.0.0.0"),
+                new XElement("ServerVersion", FirstLine(ReleaseFile("FENMERO_App.ver"))),
+                new XElement("ServerCustomVersion", FirstLine(ReleaseFile("FENMERO_CustomApp.ver"))),
                 new XElement("ServerMapping", new XElement("records",
                     new XElement("record", new XElement("key", "AutoloaderServices"), new XElement("value", 1)),
                     new XElement("record", new XElement("key", "SecureServices"), new XElement("value", 1))))).ToString();

@@ -18,7 +18,7 @@ namespace Suite.Tests
                 if (sFile.EndsWith(".dll") || sFile.EndsWith(".exe") || sFile.EndsWith(".so"))
                     File.Copy(sFile, Path.Combine(sFolder, Path.GetFileName(sFile)));
             }
-            File.WriteAllText(Path.Combine(sFolder, "Centerpoint.db3"), ""); // an empty local database
+            File.WriteAllText(Path.Combine(sFolder, "centerpoint.db3"), ""); // an empty local database
             return sFolder;
         }
 

@@ -11,24 +11,32 @@ namespace Suite.Tests
     {
         /// <summary>
         /// An installation as the README starts it: the built bin/ (programs, libraries, settings) copied to a new folder,
-        /// its site settings pointed at the sign-in stand-in on a free port of this machine, which knows one dealer.
+        /// its site settings pointed at the sign-in stand-in on a free port of this machine, which knows one dealer with one
+        /// client and offers the reporting database.
         /// </summary>
-        private static string MakeInstallation(out Process server)
+        private static string MakeInstallation(out Process server, out string address)
         {
             string built = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(typeof(LoginToMainWindowTests).Assembly.Location), "..", "..", "bin"));
             string folder = Path.Combine(Path.GetTempPath(), "seldavex-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(folder);
             foreach (string file in Directory.GetFiles(built))
             {
-                if (file.EndsWith(".dll") || file.EndsWith(".exe") || file.EndsWith(".so") || file.EndsWith(".enc"))
+                if (file.EndsWith(".dll") || file.EndsWith(".exe") || file.EndsWith(".so") || file.EndsWith(".enc") || file.EndsWith(".sql"))
                     File.Copy(file, Path.Combine(folder, Path.GetFileName(file)));
             }
             string serverFolder = Path.Combine(folder, "server");
             Directory.CreateDirectory(serverFolder);
             File.WriteAllText(Path.Combine(serverFolder, "users.txt"), "dealer s3cret\n");
+            File.WriteAllText(Path.Combine(serverFolder, "reportingversion.txt"), "1");
+            Directory.CreateDirectory(Path.Combine(serverFolder, "clients"));
+            File.WriteAllText(Path.Combine(serverFolder, "clients", "dealer.xml"), "<Clients><Client><clientid>" + Guid.NewGuid() +
+                "</clientid><clientname>Smith Windows</clientname><billname>Smith Windows</billname><billaddress1>1 Main St</billaddress1>" +
+                "<billaddress2 /><billaddress3 /><billcity>Springfield</billcity><billstate>IL</billstate><billzip>62701</billzip><billphone />" +
+                "<billfax /><integrationid /><extradata /><minmarkuppct>0</minmarkuppct><maxmarkuppct>0</maxmarkuppct><minmarkupamt>0</minmarkupamt>" +
+                "<maxmarkupamt>0</maxmarkupamt><clientsecurityxml /><clientaddresses /></Client></Clients>");
             var port = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
             port.Start();
-            string address = "http://127.0.0.1:" + ((System.Net.IPEndPoint)port.LocalEndpoint).Port + "/";
+            address = "http://127.0.0.1:" + ((System.Net.IPEndPoint)port.LocalEndpoint).Port + "/";
             port.Stop();
             File.WriteAllText(Path.Combine(folder, "paradigmIP.config"), "<CONFIGURATION><config RemoteServer1=\"" + address +
                 "\"/><config SecureService=\"SecureServices.asmx\"/><config AutoloaderService=\"AutoloaderServices.asmx\"/>" +
@@ -37,6 +45,28 @@ namespace Suite.Tests
                 { WorkingDirectory = folder, UseShellExecute = false, RedirectStandardOutput = true });
             server.StandardOutput.ReadLine();
             return folder;
+        }
+
+        /// <summary>
+        /// A new installation's first start makes the local database, and its login asks for the Autoloader's run, which
+        /// brings the reporting database and its password file from the server.
+        /// </summary>
+        private static void Install(string folder, string address, string refused)
+        {
+            Assert.True(StartAndWaitForWindow(folder, "dealer s3cret runcenterpoint", refused));
+            File.WriteAllText(Path.Combine(folder, "Autoloader.config"), "<configuration><autoloader RemoteServer1=\"" + address +
+                "\" SecureService=\"SecureServices.asmx\" AutoloaderService=\"AutoloaderServices.asmx\" /></configuration>");
+            var autoloader = new ProcessStartInfo("mono", "Autoloader.exe dealer s3cret NONE silentmode") { WorkingDirectory = folder, UseShellExecute = false };
+            autoloader.EnvironmentVariables["MONO_IOMAP"] = "all";
+            using (Process run = Process.Start(autoloader))
+                run.WaitForExit();
+            Assert.True(File.Exists(Path.Combine(folder, "Reporting.db3")) && File.Exists(Path.Combine(folder, "reporting.dat")));
+        }
+
+        private static string Refused()
+        {
+            var strings = new ResourceManager("CenterpointMain.CenterpointMainResources.Strings", Assembly.Load("SeldaVex"));
+            return strings.GetString("UnableToLogInVerifyThatTheUsernameAndPasswordAreCorrectAndTryToLogInAgainIfThisProblemPersistsContactYourSystemAdministrator");
         }
 
         private static void Run(string program, string arguments, out string output)
@@ -56,8 +86,8 @@ namespace Suite.Tests
         }
 
         /// <summary>
-        /// Starts SeldaVex.exe and waits until a window of the display shows the text; false if none does in time. When the
-        /// licence agreement shows, the user agrees to it and accepts it.
+        /// Starts SeldaVex.exe and waits until a window of the display whose name begins with the text shows; false if none
+        /// does in time. When the licence agreement shows, the user agrees to it and accepts it.
         /// </summary>
         private static bool StartAndWaitForWindow(string folder, string arguments, string text)
         {
@@ -71,7 +101,7 @@ namespace Suite.Tests
                     for (DateTime end = DateTime.Now.AddMinutes(3); DateTime.Now < end && !program.HasExited; System.Threading.Thread.Sleep(2000))
                     {
                         Run("xwininfo", "-root -tree", out string windows);
-                        if (windows.Contains("\"" + text + "\""))
+                        if (windows.Contains("\"" + text))
                             return true;
                         if (windows.Contains("\"" + agreement.GetString("btnAccept.Text") + "\""))
                         {
@@ -89,36 +119,50 @@ namespace Suite.Tests
             }
         }
 
-        // The user and password given on the command line go through the program's own login (clsAuthenticate against
-        // the sign-in stand-in), its local database is made on first start, the user accepts the licence agreement, and
-        // the main window opens with its quotes' start page.
+        // After the Autoloader's first run, the user and password given on the command line go through the program's own
+        // login (clsAuthenticate against the sign-in stand-in), the user accepts the licence agreement, the login's
+        // synchronisation copies the user, its clients and the server's time stamp into the local database, which lifts the
+        // application's expiry, and the main window opens with its quotes' start page. With the server away, a local
+        // login then finds the synchronised user.
         [Fact]
-        public void ADealerLogsInAndTheMainWindowOpens()
+        public void ADealerLogsInSynchronisesAndLaterLogsInLocally()
         {
-            string folder = MakeInstallation(out Process server);
+            string folder = MakeInstallation(out Process server, out string address);
             try
             {
+                Install(folder, address, Refused());
+                Assert.True(IsDisabled(folder));
                 Assert.True(StartAndWaitForWindow(folder, "dealer s3cret runcenterpoint", WeltaRia.CenterpointResources.Strings.StartPageTabName));
-                Assert.True(File.Exists(Path.Combine(folder, "centerpoint.db3")));
                 Assert.True(File.Exists(Path.Combine(folder, "server", "eula.txt")));
+                Assert.False(IsDisabled(folder));
+
+                server.Kill();
+                Assert.True(StartAndWaitForWindow(folder, "dealer s3cret runcenterpoint - - - - - LocalMode", WeltaRia.CenterpointResources.Strings.StartPageTabName));
             }
             finally
             {
-                server.Kill();
+                if (!server.HasExited)
+                    server.Kill();
                 Directory.Delete(folder, true);
             }
+        }
+
+        /// <summary>Whether the installation's application object, for the dealer, finds the application disabled.</summary>
+        private static bool IsDisabled(string folder)
+        {
+            var application = new ZALDETIA.ApplicationObject.clsApplicationObject(folder);
+            application.User.UserID = new Guid(System.Security.Cryptography.MD5.Create().ComputeHash(System.Text.Encoding.UTF8.GetBytes("dealer")));
+            return application.ApplicationDisabled;
         }
 
         // A wrong password is refused by the server and the program says so with its own message.
         [Fact]
         public void AWrongPasswordIsRefusedWithTheProgramsMessage()
         {
-            string folder = MakeInstallation(out Process server);
+            string folder = MakeInstallation(out Process server, out _);
             try
             {
-                var strings = new ResourceManager("CenterpointMain.CenterpointMainResources.Strings", Assembly.Load("SeldaVex"));
-                string refused = strings.GetString("UnableToLogInVerifyThatTheUsernameAndPasswordAreCorrectAndTryToLogInAgainIfThisProblemPersistsContactYourSystemAdministrator");
-                Assert.True(StartAndWaitForWindow(folder, "dealer wrong", refused));
+                Assert.True(StartAndWaitForWindow(folder, "dealer wrong", Refused()));
             }
             finally
             {
