@@ -59,6 +59,12 @@ namespace WeltaRia.BusinessLogic
         /// <summary>The value of a hard-coded yes/no answer; null when the answer is not one.</summary>
         public bool? HardcodedTrueFalseAnswer { get; set; }
 
+        /// <summary>The backend name of the answer it stands for (a question or dimension answer, or a mull value).</summary>
+        public string BackendName { get { return (Answer ?? MullValue)?.BackendName; } }
+
+        /// <summary>The Guid the steps configurator's drop-down knows the answer by (Guid.Empty for its empty entry).</summary>
+        public Guid UniqueIdentifier { get; set; }
+
         /// <summary>The marketing text loaded for the answer's tree node or windowset.</summary>
         public List<string> OriginalMarketingText { get; set; }
 

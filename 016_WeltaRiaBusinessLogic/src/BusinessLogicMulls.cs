@@ -29,6 +29,27 @@ namespace WeltaRia.BusinessLogic
         /// <summary>The question text of the mirror question.</summary>
         public const string MIRROR_QUESTION_DISPLAYNAME = "Mirror Mull";
 
+        /// <summary>The IDs of the fixed mull questions' rows in the mull panel (165's MullControlB tells them apart by these).</summary>
+        public static readonly Guid MULLTYPE_QUESTION_ID = new Guid("0B9E4C61-2A47-4E0B-9C1D-6F1B0E3A7101");
+        public static readonly Guid MULLOPTION_QUESTION_ID = new Guid("0B9E4C61-2A47-4E0B-9C1D-6F1B0E3A7102");
+        public static readonly Guid MULLVALUE_QUESTION_ID = new Guid("0B9E4C61-2A47-4E0B-9C1D-6F1B0E3A7103");
+        public static readonly Guid CUSTOMMULLVALUE_QUESTION_ID = new Guid("0B9E4C61-2A47-4E0B-9C1D-6F1B0E3A7104");
+        public static readonly Guid MULLMIRROR_QUESTION_ID = new Guid("0B9E4C61-2A47-4E0B-9C1D-6F1B0E3A7105");
+
+        /// <summary>
+        /// The library's alternate value and additional attributes of a mull question over the mulls (of their
+        /// mull value when question is null), as BusinessLogicWrapping gives them for wrapping; null when the
+        /// configuration turns alternate values off.
+        /// </summary>
+        public static string GetAlternateAttributes(ExtensibleMullQuestion question, string attribute, MullList mulls, out AdditionalAttribute[] attributes, AWindowGroup windowGroup, ParadigmPlusAppConfig config)
+        {
+            attributes = null;
+            if (!config.AlternateValuesEnabled) return null;
+            if (question == null) return windowGroup.LibraryObject.GetMullCommonValueAttributeValue(attribute, mulls);
+            attributes = windowGroup.LibraryObject.GetMullCommonQuestionAdditionalAttributes(mulls, question);
+            return windowGroup.LibraryObject.GetMullCommonQuestionAttributeValue(attribute, mulls, question);
+        }
+
         #region Helpers and validation
 
         public static MullHelper[] CreateMullHelpers(MullList mulls, AWindowset newWindowset, AWindowGroup windowGroup)

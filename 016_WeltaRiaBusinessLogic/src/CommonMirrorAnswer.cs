@@ -6,5 +6,7 @@ namespace WeltaRia.BusinessLogic
     /// * No = all window units are off the same a these acceptable values
     /// * AnswersDiffer = the answers differ on the window units and the common question must be set on each go set by set in order to mirror the layout
     /// </summary>
-    public enum CommonMirrorAnswer { NotSet, No, Yes, AnswersDiffer }
+    public enum CommonMirrorAnswer { NotSet, No, Yes, AnswersDiffer,
+        // 165's MullControlB names the state before the mulls are read.
+        AnswerUnknown = NotSet }
 }

@@ -33,6 +33,9 @@ namespace WeltaRia.BusinessLogic
         /// Every member has an explicit value, because the int is written into saved session state.
         /// Existing numbers must never change.
         /// </summary>
-        BuildFromAssessment = 6
+        BuildFromAssessment = 6,
+        // Members the configurator's screens name (appended).
+        LinkedProductSelection_Assessment_EditModeLine = 7,
+        LinkedProductSelection_Assessment_NewLine = 8
     }
 }

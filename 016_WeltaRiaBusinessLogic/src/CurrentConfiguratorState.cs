@@ -13,6 +13,13 @@ namespace WeltaRia.BusinessLogic
         NomenclatureSelection,
         // Members the business logic names (appended).
         NormalOperation = 6,
-        ProductSelection = 7
+        ProductSelection = 7,
+        // Named by the configurator's screens (132).
+        ComboSelection = 8,
+        NoPartsEntered = 9,
+        NoSelection = 10,
+        PartsEnteredOrderAdded = 11,
+        PartsEnteredOrderNotPriced = 12,
+        UnitSelection = 13
     }
 }

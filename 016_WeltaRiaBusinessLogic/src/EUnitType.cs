@@ -8,6 +8,10 @@ namespace WeltaRia.BusinessLogic
         Standard,
         Custom,
         // Members the business logic names (appended).
-        enProduct = 2
+        enProduct = 2,
+        // 059's warm start adds a window set as a custom unit.
+        CU = Custom,
+        // Named by the configurator's screens (132).
+        UnitTypeMonoCAD = 3
     }
 }

@@ -22,6 +22,9 @@ namespace WeltaRia.BusinessLogic
         LeftFacing,
         RightFacing,
         GrowAsNeeded,
-        KeepSize
+        KeepSize,
+        // Members the configurator's screens name (appended).
+        ComingSoon = 15,
+        errReadingFile = 16
     }
 }

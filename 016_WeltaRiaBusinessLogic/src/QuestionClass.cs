@@ -137,6 +137,28 @@ namespace WeltaRia.BusinessLogic
         WindowGroupModifiedTipToTipDimension = 912,
         WindowGroupTipToTipMeasurementValue = 913,
         WindowSetRODimension = 914,
-        WindowSetTipToTipMeasurementValue = 915
+        WindowSetTipToTipMeasurementValue = 915,
+        // Named by the configurator's screens (132).
+        AnswerFree = 916,
+        ComboPropertyDimension = 917,
+        GrilleFree = 918,
+        GrilleMultiChoice = 919,
+        GrillePattern = 920,
+        GrillePatternQuestion = 921,
+        GrillePatternQuestionPatternOnly = 922,
+        GrilleType = 923,
+        GrilleTypeAndPattern = 924,
+        LayoutDimension = 925,
+        MultiChoice = 926,
+        NoAnswer = 927,
+        ProductSelectionBrandSelection = 928,
+        ProductSelectionFamilySelection = 929,
+        ProductSelectionLayoutSelection = 930,
+        ProductSelectionSeriesSelection = 931,
+        QuestionOrAnswerTypeDimension = 932,
+        SingleDimensionWindow = 933,
+        SubLayoutDimension = 934,
+        // Named by the configurator's screens (132).
+        ProductLabel = 935
     }
 }

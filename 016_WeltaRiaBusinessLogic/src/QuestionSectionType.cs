@@ -44,6 +44,10 @@ namespace WeltaRia.BusinessLogic
         /// <summary>
         /// Nomenclature
         /// </summary>
-        Nomenclature = 9
+        Nomenclature = 9,
+        /// <summary>
+        /// Category - a top-level section that groups others (059's StepsContainAllVisibleUnlockedQuestions reports under its name).
+        /// </summary>
+        Category = 10
     };
 }

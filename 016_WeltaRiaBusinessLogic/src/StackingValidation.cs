@@ -10,6 +10,10 @@ namespace WeltaRia.BusinessLogic
         /// </summary>
         OK,
         SoftError,
-        HardError
+        HardError,
+        // 165's CtrlChooseMullingSite names them.
+        WithoutErrors = OK,
+        WithMullSiteWarning = SoftError,
+        WithErrors = HardError
     }
 }

@@ -7,6 +7,9 @@ namespace WeltaRia.BusinessLogic
         /// </summary>
         Match,
         Custom,
-        OneWide
+        OneWide,
+        // 165's StackingRules names them.
+        One_Wide = OneWide,
+        Inline = Match
     }
 }

@@ -22,6 +22,11 @@ namespace WeltaRia.BusinessLogic
         GrillePatternQuestion,
         GrillePattern,
         ApplyImage,
-        ResetAppliedImage
+        ResetAppliedImage,
+        // Named by the older DEC controls (243).
+        AllWS = 11,
+        ConnectionPoints = 12,
+        GrilleQuestion = 13,
+        ResetApplyImage = 14
     }
 }

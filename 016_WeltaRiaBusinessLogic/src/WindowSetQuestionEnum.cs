@@ -22,6 +22,37 @@ namespace WeltaRia.BusinessLogic
         StartYOverRide,
         TipToTipDisplayOnly,
         EndX,
-        EndY
+        EndY,
+        // Named by the older DEC controls (243).
+        DisplayOnlyTipToTip = 14,
+        KeepGrow = 15,
+        MeasureType = 16,
+        RODimension = 17,
+        TTMeasurements = 20,
+        TTMeasurementsReadOnly = 21,
+        TipToTipType = 22,
+        WindowSetStandard = 23,
+        WindowSetStandardStatus = 24,
+        WindowsetDimension = 25,
+        WindowsetFacing = 26,
+        WindowsetKeepGrow = 27,
+        WindowsetRight = 28,
+        WindowsetStartX = 29,
+        WindowsetStartXOverride = 30,
+        WindowsetStartY = 31,
+        WindowsetStartYOverride = 32,
+        WindowsetTipToTip = 33,
+        WindowsetTop = 34,
+        // Named by the configurator's screens (132): the start position under its other names, the tip-to-tip
+        // entries and the component dimensions.
+        StartLeft = StartX,
+        StartLeftOverride = StartXOverRide,
+        StartTop = StartY,
+        StartTopOverride = StartYOverRide,
+        TTCleanDimension = 35,
+        TTDirtyDimension = 36,
+        TTDirtyDimDisplay = 37,
+        ComponentDimensionDisplay = 38,
+        ComponentDimensionEntry = 39
     }
 }

@@ -314,7 +314,7 @@ namespace ZALDETIA.LineItemConfigurator {
       {
         // Throws on every set because an Icon object cannot be passed across application domains.
         // Callers must send the icon as Base64 through AppIconImage.
-        throw new Exception("AppIcon property should no longer be used.  Use AppIconImage instead.  This property is not compatiable with appDomains");
+        throw new System.Exception("AppIcon property should no longer be used.  Use AppIconImage instead.  This property is not compatiable with appDomains");
       }
     }
 
@@ -1226,7 +1226,7 @@ namespace ZALDETIA.LineItemConfigurator {
             LineItemConfigurator.UnsafeNativeMethods.EnumThreadWindows(LineItemConfigurator.SafeNativeMethods.GetCurrentThreadId(), new NativeMethods.EnumThreadWindowsCallback(Callback), LineItemConfigurator.NativeMethods.NullHandleRef);
         }
         // Windows' calls are missing under Mono: there are no native windows of the thread to go through.
-        catch (Exception ex) when (ex is DllNotFoundException || ex is EntryPointNotFoundException)
+        catch (System.Exception ex) when (ex is DllNotFoundException || ex is EntryPointNotFoundException)
         {
         }
       }

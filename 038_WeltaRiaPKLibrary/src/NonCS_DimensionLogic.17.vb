@@ -509,7 +509,7 @@ Partial Public Class NonCS_DimensionLogic
     Public Sub StandardParametricDimensionChangeLogic(ByVal newDimension As Dimension, ByVal oldDimension As Dimension, ByVal windowset As AWindowset)
         'walk windows
         For Each win As AWindow In windowset.Windows
-            Dim di As WeltaRia.DrawingInformation = New WeltaRia.DrawingInformation()
+            Dim di As DrawingInformation = New DrawingInformation()
             ' Only the first window whose cached drawing info is a MultiPanelDoor is handled,
             ' and its pocket count applies to the whole windowset. Windows without cached info
             ' are skipped.
@@ -527,7 +527,7 @@ Partial Public Class NonCS_DimensionLogic
     Public Sub StandardParametricFillWindowsLogic(ByVal windowset As AWindowset)
         'walk windows
         For Each win As AWindow In windowset.Windows
-            Dim di As WeltaRia.DrawingInformation = New WeltaRia.DrawingInformation()
+            Dim di As DrawingInformation = New DrawingInformation()
             If (SharedLibrary.TryGetDrawingInfoCache(SharedLibrary.GetMainWindow(win), di)) Then
                 If (di.ParametricName = "MultiPanelDoor") Then
                     FillMultiPanelDoorGeneric(windowset, win)

@@ -532,7 +532,7 @@ Partial Public Class NonCS_DimensionLogic
 
         '##################  VINYL ALUM SKYWALL DIMENSION FILTERING ######################
 
-        If SourceWindowset.ProductConfiguration = ProductConfigurations.VinylAlumSkywall Then FilterWindowsetDimensions(SourceWindowset)
+        If SourceWindowset.ProductConfiguration = ProductConfigurations.VinylAlumSkywall Then SkywallUnit.FilterWindowsetDimensions(SourceWindowset)
 
         '################## CALL SIZE DIMENSION FILTERING ########################
         'Call size default and min/max - only when template ds does not have opening
@@ -554,7 +554,7 @@ Partial Public Class NonCS_DimensionLogic
             '	2) Not growsize and not measured by call size
             'Else make Call Dimensions editable and available
 
-            Dim DesiredTipToTipType As TipToTipTypes = GetTipToTipType(SourceWindowset.Dimensions)
+            Dim DesiredTipToTipType As TipToTipTypes = SharedLibrary.GetTipToTipType(SourceWindowset.Dimensions)
             Dim value As Boolean
             ' True means the call dimensions are disabled. By default that happens for grow size,
             ' for any shape that is not a rectangle, or when any tip to tip type is chosen.

@@ -51,7 +51,7 @@ Partial Public Class NonCS_DimensionLogic
                         ' the part count matches. The Single total is rounded with step
                         ' 0.0078125 (1/128) before the compare, so it is not compared as an
                         ' exact float.
-                        If ZALDETIA.CommonLibrary.GeneralMath.Round(total, 0.0078125F) <> 1 Then
+                        If ZALDETIA.CommonLibrary.GeneralMath.Round(total, 0.0078125F, ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.Nearest) <> 1 Then
                             myAnswer.Visible = False
                         End If
                     End If

@@ -517,7 +517,7 @@ Partial Public Class NonCS_DimensionLogic : Inherits VSAPKLibrary
             Dim dimchangeErrorList As New DimensioningTemplateRecalculateErrorList
             ' TCD values are refreshed only on the synced path, after any stacking recalculation
             ' above.
-            UpdateTCDDimensions(SourceWindowGroup, dimchangeErrorList)
+            UpdateTCDConfigurationDimensions(SourceWindowGroup, dimchangeErrorList)
         End If
 
         'If the windowgroup has the new clothdoor configuration, then all the windowgroups in it should be synced

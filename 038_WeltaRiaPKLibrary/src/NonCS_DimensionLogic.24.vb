@@ -204,7 +204,7 @@ Partial Public Class NonCS_DimensionLogic
                     ' A collapse also requires every remaining cell to have equal call height and
                     ' call width values. This check runs even when GoodGrid is already False,
                     ' which leaves the result unchanged.
-                    If Not cell.CallSizeAnswer.CallHeight.FloatValue = cell.CallSizeAnswer.CallWidth.FloatValue Then
+                    If Not cell.CallSizeAnswer.HeightAnswer.FloatValue = cell.CallSizeAnswer.WidthAnswer.FloatValue Then
                         GoodGrid = False
                         Exit For
                     End If

@@ -210,7 +210,7 @@ Partial Public Class NonCS_DimensionLogic
             If lTipToTipTypeDimension IsNot Nothing _
                     AndAlso lTipToTipTypeDimension.CurrentAnswer IsNot Nothing Then
 
-                If GetTipToTipType(lTipToTipTypeDimension.CurrentAnswer.BackendName) = TipToTipTypes.FromTheBottomRailCenterlineToTheTopRailTopRail Then
+                If SharedLibrary.GetTipToTipType(lTipToTipTypeDimension.CurrentAnswer.BackendName) = TipToTipTypes.FromTheBottomRailCenterlineToTheTopRailTopRail Then
                     Dim lSlabSubUnitDim As Dimension = Nothing
                     ' The -1 default marks "no valid value entered". Any negative result counts as
                     ' missing, so a real entry of 0 or more keeps the slab width locked.
@@ -418,8 +418,8 @@ Partial Public Class NonCS_DimensionLogic
         lADP = GetADP(SourceSubUnit)
         ' This is the last step, so a rail inherited from a continuous rail ends fully locked,
         ' even the face and rail position just unlocked above. Visibility is left unchanged.
-        If Not IsNothing(lADP) AndAlso TypeOf lADP Is VS4ASSYinternal.SnRIntermediateRailParametric _
-            AndAlso CType(lADP, VS4ASSYinternal.SnRIntermediateRailParametric).IsInheritedFromContinuousRail Then
+        If Not IsNothing(lADP) AndAlso TypeOf lADP Is SnRIntermediateRailParametric _
+            AndAlso CType(lADP, SnRIntermediateRailParametric).IsInheritedFromContinuousRail Then
             For Each lDimension In SourceSubUnit.Dimensions
                 lDimension.Locked = True
             Next

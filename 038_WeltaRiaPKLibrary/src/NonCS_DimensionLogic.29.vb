@@ -229,7 +229,7 @@ FillAndExit:
         Else
             ' When tip-to-tip drives the frame, a "Yes" roof pitch entry answer is reset to "No"
             ' as rule-supplied.
-            Dim rpe As ADimension = SourceWindowset.Dimensions("Roof Pitch Entry")
+            Dim rpe As Dimension = SourceWindowset.Dimensions("Roof Pitch Entry")
             If rpe IsNot Nothing AndAlso rpe.CurrentAnswer IsNot Nothing AndAlso rpe.CurrentAnswer.BackendName = "Yes" Then
                 rpe.SetCurrentAnswerAndAnsweredBy(rpe.Answers("No"), AnsweredBy.RuleLogicSupplied)
             End If

@@ -388,7 +388,7 @@ Partial Public Class NonCS_DimensionLogic
         ' In the sun room configurator this returns False before touching anything. Through the
         ' And in GetStandaloneTCDModifiedWindowGroupDimensions, that makes the group result False
         ' even when the ADP step succeeds.
-        If InSunRoomConfigurator Then
+        If LibraryObject.InSunRoomConfigurator Then
             Return False
         End If
 
@@ -625,14 +625,14 @@ Partial Public Class NonCS_DimensionLogic
         ' When the group ADP is not synced at Object level, the function reaches End Function and
         ' returns the default ExtendedShapes value.
         If IsWindowGroupADPSynced(SourceWindowGroup, ADPSyncLevels.Object) Then
-            Return SourceWindowGroup.ADP.Shape
+            Return DirectCast(SourceWindowGroup.ADP, AAdvacnedDrawingParametric).Shape
         End If
 
     End Function
 
     Protected Overridable Function GetTCDWindowsetShape(ByVal SourceWindowset As AWindowset) As ExtendedShapes
         If IsWindowsetADPSynced(SourceWindowset, ADPSyncLevels.Object) Then
-            Return SourceWindowset.ADP.Shape
+            Return DirectCast(SourceWindowset.ADP, AAdvacnedDrawingParametric).Shape
         Else
         End If
 
@@ -640,7 +640,7 @@ Partial Public Class NonCS_DimensionLogic
 
     Protected Overridable Function GetTCDWindowShape(ByVal SourceWindow As AWindow) As ExtendedShapes
         If IsWindowADPSynced(SourceWindow, ADPSyncLevels.Object) Then
-            Return SourceWindow.ADP.Shape
+            Return DirectCast(SourceWindow.ADP, AAdvacnedDrawingParametric).Shape
         Else
         End If
 
@@ -666,14 +666,14 @@ Partial Public Class NonCS_DimensionLogic
     Private Function IsTCDShape(ByVal SourceWindowGroup As AWindowGroup) As Boolean
         'Here we chek first if the WG ADP must have shapes at the ADP level are synced. (ADP's store extended shapes)
         If IsWindowGroupADPSynced(SourceWindowGroup, ADPSyncLevels.Object) Then
-            Return IsTCDShape(SourceWindowGroup.ADP.Shape)
+            Return IsTCDShape(DirectCast(SourceWindowGroup.ADP, AAdvacnedDrawingParametric).Shape)
         End If
     End Function
 
     Private Function IsTCDShape(ByVal SourceWindowset As AWindowset) As Boolean
         'Here we chek first if the windowset must have shapes at the ADP level are synced. (ADP's store extended shapes)
         If IsWindowsetADPSynced(SourceWindowset, ADPSyncLevels.Object) Then
-            Return IsTCDShape(SourceWindowset.ADP.Shape)
+            Return IsTCDShape(DirectCast(SourceWindowset.ADP, AAdvacnedDrawingParametric).Shape)
         End If
         Return IsTCDShape(SourceWindowset.Shape)
     End Function
@@ -681,7 +681,7 @@ Partial Public Class NonCS_DimensionLogic
     Private Function IsTCDShape(ByVal SourceWindow As AWindow) As Boolean
         'Here we chek first if the window must have shapes at the ADP level are synced. (ADP's store extended shapes)
         If IsWindowADPSynced(SourceWindow, ADPSyncLevels.Object) Then
-            Return IsTCDShape(SourceWindow.ADP.Shape)
+            Return IsTCDShape(DirectCast(SourceWindow.ADP, AAdvacnedDrawingParametric).Shape)
         End If
         Return IsTCDShape(SourceWindow.Shape)
     End Function

@@ -647,7 +647,7 @@ Partial Public Class NonCS_DimensionLogic
                                 result = TestDesiredWidthAndApplyHeight(ws, desiredSizeW, wfSettings)
                             End While
                             ' MullTypes.X means the search produced no fallback type.
-                            If (Not result AndAlso defaultedMullType <> MullTypes.X) Then
+                            If (Not result AndAlso defaultedMullType <> WeltaRia.MullTypes.X) Then
                                 ApplyMullType(ws, defaultedMullType)
                                 If (defaultedMullOption <> 0) Then ApplyMullOption(ws, defaultedMullOption)
                                 'Size the mull custom but set it to the increment model
@@ -759,7 +759,7 @@ Partial Public Class NonCS_DimensionLogic
                                         End If
                                     End If
                                 End While
-                                If (Not result And Not (defaultedMullType = MullTypes.X)) Then
+                                If (Not result And Not (defaultedMullType = WeltaRia.MullTypes.X)) Then
                                     ApplyMullType(ws, defaultedMullType)
                                     If (defaultedMullOption <> 0) Then ApplyMullOption(ws, defaultedMullOption)
                                     'function is defined in Dimension Logic - Regions

@@ -160,8 +160,8 @@ Partial Public Class NonCS_DimensionLogic
         Dim HeightError As Single = DesiredHeight - SourceWindowset.Height
         ' Both axes must pass the tolerance check. Otherwise the function value is never assigned
         ' and stays False.
-        If SharedLibrary.DesiredSizeToleranceValidation(DesiredWidth, SourceWindowset.Width, DimTolerance) = ToleranceCheckResult.Success _
-            AndAlso SharedLibrary.DesiredSizeToleranceValidation(DesiredHeight, SourceWindowset.Height, DimTolerance) = ToleranceCheckResult.Success Then
+        If SharedLibrary.DesiredSizeToleranceValidation(DesiredWidth, SourceWindowset.Width, DimTolerance) = eDesiredSizeValidationResults.WithinTolerance _
+            AndAlso SharedLibrary.DesiredSizeToleranceValidation(DesiredHeight, SourceWindowset.Height, DimTolerance) = eDesiredSizeValidationResults.WithinTolerance Then
             'Only if there are no Hard Limitations on the sizes we will determine a successful match
             If Not HasHardLimitationsDuringProductSearch(SourceWindowset.ParentWindowGroup) Then
                 TestDesiredSize = True
@@ -552,7 +552,7 @@ Partial Public Class NonCS_DimensionLogic
             'Loop through answers and select the largest that can be set
             For Each sortedAnswer As Answer In WidthSizeDim.Answers
                 'If the Sorted Call Answer Matches the Desired Width
-                If sortedAnswer.Visible AndAlso sortedAnswer.FloatValue > 0 AndAlso SharedLibrary.DesiredSizeToleranceValidation(CustomWidth, sortedAnswer.FloatValue, wfSettings.DesiredSizeTolerance) = ToleranceCheckResult.Success Then
+                If sortedAnswer.Visible AndAlso sortedAnswer.FloatValue > 0 AndAlso SharedLibrary.DesiredSizeToleranceValidation(CustomWidth, sortedAnswer.FloatValue, wfSettings.DesiredSizeTolerance) = eDesiredSizeValidationResults.WithinTolerance Then
                     SourceWindowset.TrackDimensionChange(WidthSizeDim, sortedAnswer, AnsweredBy.System)
                     'The Tolerance will be included in the search for the Height
                     Dim successfulCallSelect As Boolean = SetWindowsetCallSizeDimension(SourceWindowset, CustomOpeningDim, CustomHeight, wfSettings.DesiredSizeTolerance, LargestHeight)
@@ -580,7 +580,7 @@ Partial Public Class NonCS_DimensionLogic
                     Dim customCalled As Boolean = False
                     ' The first visible custom call answer is used.
                     For Each CallSizeAnswer As Answer In WidthSizeDim.Answers
-                        If CallSizeAnswer.Visible AndAlso Me.SharedLibrary.QnAHelpers.DimensionAnswerIsCustom(CallSizeAnswer) Then
+                        If CallSizeAnswer.Visible AndAlso SharedLibrary.QnAHelpers.DimensionAnswerIsCustom(CallSizeAnswer) Then
                             SourceWindowset.TrackDimensionChange(WidthSizeDim, CallSizeAnswer, AnsweredBy.System)
                             SourceWindowset.FillWindowsWrap()
                             customCalled = True

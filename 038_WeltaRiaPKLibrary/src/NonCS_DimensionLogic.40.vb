@@ -608,7 +608,7 @@ Partial Public Class NonCS_DimensionLogic
             ' The adjusted sizes assume full frame sizes. The measurement type is switched to
             ' "Frame Size" when that answer is visible, and the function proceeds only if the
             ' switch takes effect.
-            If GetTipToTipType(SourceWindowset) <> TipToTipTypes.FrameSize Then
+            If SharedLibrary.GetTipToTipType(SourceWindowset) <> TipToTipTypes.FrameSize Then
                 okToProceed = False
                 Dim TTTTypeDimension As Dimension = SourceWindowset.Dimensions("TipToTip Measurement Type")
                 If TTTTypeDimension IsNot Nothing Then
@@ -616,7 +616,7 @@ Partial Public Class NonCS_DimensionLogic
                     Dim FrameSizeAnswer As Answer = TTTTypeDimension.Answers("Frame Size")
                     If FrameSizeAnswer IsNot Nothing AndAlso FrameSizeAnswer.Visible Then
                         SourceWindowset.TrackDimensionChange(TTTTypeDimension, FrameSizeAnswer, AnsweredBy.ProgramDefault)
-                        If GetTipToTipType(SourceWindowset) = TipToTipTypes.FrameSize Then
+                        If SharedLibrary.GetTipToTipType(SourceWindowset) = TipToTipTypes.FrameSize Then
                             okToProceed = True
                         End If
                     End If

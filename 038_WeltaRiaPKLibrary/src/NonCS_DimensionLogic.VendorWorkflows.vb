@@ -138,10 +138,10 @@ Partial Public Class NonCS_DimensionLogic
       ' pass. Example: desired 72, cut down 2 and tolerance 1 accept overall widths from 71 to
       ' 74.
       actualOverallWidth = filterSize + maxCutDown
-      availableAnswers = configurationSizes.GetValidSizes(actualOverallWidth, ggMinSize, activeWindowAnswer)
+      Dim validSizes = configurationSizes.GetValidSizes(actualOverallWidth, ggMinSize, activeWindowAnswer)
 
       ' Keeps only the answers for the product type of the window being filtered.
-      availableAnswers = availableAnswers.GetAnswersByProductType(sourceWindow.ProductType)
+      availableAnswers = validSizes.GetAnswersByProductType(sourceWindow.ProductType)
 
       dw = New SortedDictionary(Of Single, String)
       For Each sideliteAnswer In availableAnswers

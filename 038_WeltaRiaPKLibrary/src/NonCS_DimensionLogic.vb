@@ -9,7 +9,48 @@ Partial Public Class NonCS_DimensionLogic
     '// between these events for reasons unknown to me.
 
     Private m_OffsetCache As ZALDETIACacheGeneric(Of String, DrawingOffsetList) = New ZALDETIACacheGeneric(Of String, DrawingOffsetList)()
+
+    ''' <summary>The window's named drawing offset (SharedLibrary.DrawingHelpers), its list kept in this class's cache.</summary>
+    Protected Function GetDrawingOffset(ByVal window As AWindow, ByVal OffsetBackendName As String, ByVal DefaultValue As Single, ByRef lOffsets As DrawingOffsetList) As Single
+        Return SharedLibrary.DrawingHelpers.GetDrawingOffset(window, OffsetBackendName, DefaultValue, lOffsets, m_OffsetCache)
+    End Function
+
+    Protected Function GetWindowDrawingOffsets(ByVal window As AWindow) As DrawingOffsetList
+        Return SharedLibrary.DrawingHelpers.GetWindowDrawingOffsets(window, m_OffsetCache)
+    End Function
 #End Region
+
+    ''' <summary>
+    ''' The offset of a slab location: the window's drawing offset named as the location (for example
+    ''' "SlabLeftStile"), 0 where the window has none.
+    ''' </summary>
+    Public Overridable Function GetSlabOffsetValue(ByVal window As AWindow, ByVal ProductType As ProductTypes, ByVal OffsetLocation As OffsetLocations, ByRef lOffsetList As DrawingOffsetList) As Single
+        Return GetDrawingOffset(window, OffsetLocation.ToString(), 0, lOffsetList)
+    End Function
+
+    ''' <summary>The frame's special slab offset (drawing offset "SpecialSlabOffset"), else the default.</summary>
+    Public Overridable Function GetSpecialSlabOffsetValue(ByVal window As AWindow, ByVal DefaultValue As Single) As Single
+        Dim lOffsetList As DrawingOffsetList = Nothing
+        Return GetDrawingOffset(window, "SpecialSlabOffset", DefaultValue, lOffsetList)
+    End Function
+
+    ''' <summary>Syncs the ADPs of the window group's windowsets, windows, mulls and sub-units with their units.</summary>
+    Protected Sub SyncADPConfiguration(ByVal SourceWindowGroup As AWindowGroup)
+        SyncAllADPs(SourceWindowGroup)
+    End Sub
+
+    ''' <summary>
+    ''' Reruns the window group's dimensioning templates (its tip-to-tip and ADP dimensions) without a value change;
+    ''' 097's question filtering asks for it by name.
+    ''' </summary>
+    Public Function UpdateTCDConfigurationDimensions(ByVal SourceWindowGroup As AWindowGroup, ByVal SourceRecalculateErrors As IDimensioningTemplateRecalculateErrorList) As Boolean
+        Return GetStandaloneTCDModifiedWindowGroupDimensions(SourceWindowGroup, New DimensionList, SourceRecalculateErrors)
+    End Function
+
+    ''' <summary>An eyebrow's arc is symmetric, so it takes only the ratios that read the same from either side.</summary>
+    Private Function IsRatioSupportedByShape(ByVal SourceRatio As Ratio) As Boolean
+        Return SourceRatio.SequenceEqual(Enumerable.Reverse(SourceRatio))
+    End Function
 
 #Region "Before/After Window Transaction Log"
 
@@ -328,7 +369,7 @@ Partial Public Class NonCS_DimensionLogic
                 End If
                 If IsWindowGroupADPSynced(windowset.ParentWindowGroup, ADPSyncLevels.All) Then
                     Dim recalcList As New DimensioningTemplateRecalculateErrorList()
-                    UpdateTCDDimensions(windowset.ParentWindowGroup, recalcList)
+                    UpdateTCDConfigurationDimensions(windowset.ParentWindowGroup, recalcList)
                 End If
                 SyncADPConfiguration(windowset.ParentWindowGroup)
             ElseIf IsWindowsetADPSynced(windowset, ADPSyncLevels.All) Then

@@ -202,6 +202,8 @@ namespace DorroTo.PropControl
         /// Default height per alternate item, used by GetAlternateAttributesTotalHeight.
         /// </summary>
         private int iAlternateAttributeItemHeight = 13;
+        /// <summary>The one-based position a caller asks for the item in its category (243's window group control).</summary>
+        public int Index { get; set; }
         public PropAttributeItem(string sLabel, string sAttribute)
         {
             m_gID = System.Guid.NewGuid();
@@ -467,12 +469,36 @@ namespace DorroTo.PropControl
         TextSelect = 21,
         PredefinedList = 22,
         Item = 23,
-        ComboBox = 24
+        ComboBox = 24,
+        // 165's property panels name them: a pick list, a list of checks, an editable list and a text box.
+        DropDownList = DropList, UIComboBox = DropList, BooleanList = DropDownCheckBox,
+        EditableList = DropDown, Text = EditText, UITextBox = EditText,
+        // Named by the older DEC controls (243).
+        Edit = EditText,
+        Static = StaticText,
+        // Named by the room configurator (193).
+        STRING = EditText, LIST = DropList,
+        Unspecified = Unknown,
+        Button = 25,
+        ButtonBox = 26,
+        ChildPropList = 27,
+        Command = 28,
+        DropDownListImage = 29,
+        EllipseButtonText = 30,
+        Heading = 31,
+        ImageButton = 32,
+        Label = 33,
+        Short_text = 34,
+        StandardValue = 35,
+        StatusButton = 36
     }
     public enum PropDataType
     {
         Text,
         Integer,
         Float,
+        // Named by the older DEC controls (243).
+        String = Text,
+        Character = 3
     }
 }

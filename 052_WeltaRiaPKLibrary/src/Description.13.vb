@@ -294,10 +294,10 @@ Partial Public Class Description
                             End If
 
                             'this will label the exterior shape
-                            If descriptionmode = Description.HingeDescriptionType.PanelOnly Then
+                            If descriptionmode = HingeDescriptionType.PanelOnly Then
                                 Dim TempDesc As String = CStr(GenerateDescription_SliderFullPanel(ow, oQuestion.BackendName, oQuestion.DisplayName))
                                 DescRequiredPanels = DescRequiredPanels & TempDesc
-                            ElseIf TranslateTo = Description.DescriptionLanguage.French Then
+                            ElseIf TranslateTo = DescriptionLanguage.French Then
                                 Dim sAnswerFrench As String = TranslateValuetoFrench_Question(oQuestion.DisplayName)
                                 ' Only the PW and VW slider series keep the "(Exterior Row) "
                                 ' label. For all other series it is stripped.
@@ -351,7 +351,7 @@ Partial Public Class Description
 
         Try
             'First, Provide panel label from Required Panels 
-            If TranslateTo = Description.DescriptionLanguage.French Then
+            If TranslateTo = DescriptionLanguage.French Then
                 Dim sAnswerFrench As String = TranslateValuetoFrench_Question(QuestionDisplayName)
                 If ow.SeriesID = SeriesIDs.SliderPW Or ow.SeriesID = SeriesIDs.SliderVW Then
                 Else
@@ -435,7 +435,7 @@ Partial Public Class Description
                     If RequiredPanelBackendName.ToUpper.Contains("EXTERIOR") Then
 
                         BaseColorPanel = GenerateDescription_GenericSingleQuestion("Base Color", "Exterior Aluminum Base Color", ow, True)
-                        ColorFinishDescription = GenerateDescription_ColorFinishBySide(ow, Description.ColorFinishBySideMode.Exterior, SliderDescriptionType.CompleteUnit)
+                        ColorFinishDescription = GenerateDescription_ColorFinishBySide(ow, ColorFinishBySideMode.Exterior, SliderDescriptionType.CompleteUnit)
                         GlassDescPanel = GenerateDescription_GenericSingleQuestion(qgGLASS, "Exterior Panel Glass Type", ow, True)
 
                         ' ThermoParse False is the only state that lets the grille line print. On
@@ -463,7 +463,7 @@ Partial Public Class Description
                         End If
                     Else
                         BaseColorPanel = GenerateDescription_GenericSingleQuestion("Base Color", "Interior Aluminum Base Color", ow, True)
-                        ColorFinishDescription = GenerateDescription_ColorFinishBySide(ow, Description.ColorFinishBySideMode.Interior, SliderDescriptionType.CompleteUnit)
+                        ColorFinishDescription = GenerateDescription_ColorFinishBySide(ow, ColorFinishBySideMode.Interior, SliderDescriptionType.CompleteUnit)
                         GlassDescPanel = GenerateDescription_GenericSingleQuestion(qgGLASS, "Interior Panel Glass Type", ow, True)
 
                         ' On an interior panel, any outer row glass (T or S) suppresses the grille
@@ -553,7 +553,7 @@ Partial Public Class Description
                     GrilleDesc = GenerateDescription_GetGrilleData(ow)
                     GrilleDesc = GrilleDesc.Replace(",", "")
 
-                    If TranslateTo = Description.DescriptionLanguage.French Then
+                    If TranslateTo = DescriptionLanguage.French Then
                         If DescriptionColorFinish <> "" Then
                             DescFullPanel = DescFullPanel & DescriptionColorFinish & vbNewLine
                         End If

@@ -302,7 +302,7 @@ Partial Public Class Description
 						' then falls back to its base colour line, except for series 18, which
 						' gets no colour line.
 						Try
-							colorfinishproper = GenerateDescription_ColorFinishBySide(ow, ColorFinishBySideMode.Exterior, Description.SliderDescriptionType.ScreenOnly)
+							colorfinishproper = GenerateDescription_ColorFinishBySide(ow, ColorFinishBySideMode.Exterior, SliderDescriptionType.ScreenOnly)
 						Catch ex As Exception
 
 						End Try

@@ -134,7 +134,7 @@ Partial Public Class Description
             ' ORDER BY, so if several units qualify, any one may be returned. If none
             ' qualifies, UOM is null.
             Dim searchQuery As String = "Select ID,code,description,PurchaseDescription2, (Select top 1 [UnitName] from [UnitsOfMeasure] where [IsStockUoM] = 1 and [ConversionFactor] = 1 and [ItemMasterID] = itemmasters.ID) as UOM from itemmasters where code = @PartNumber and ISDeleted = 0"
-            Dim strConnection As String = SeldaVexAppConfig.CenterpointConnectionString
+            Dim strConnection As String = ParadigmPlusAppConfig.CenterpointConnectionString
             If strConnection.ToUpper().Contains("WTSTEST") Then
                 strConnection = "server=10.12.23.22\fenmero;uid=FenmeroAdmin;pwd=<password>;database=StandardFENMERO"
             End If

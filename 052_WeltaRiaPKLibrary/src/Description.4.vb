@@ -227,7 +227,7 @@ Partial Public Class Description
                 End If
             Case "Operation"
             Case "Product Type"
-                If TranslateTo = DescriptionLanguage.French OrElse IsFrenchClient(SourceCommon, Nothing) Then
+                If TranslateTo = DescriptionLanguage.French OrElse CommonConstants.IsFrenchClient(SourceCommon, Nothing) Then
                     ' An explicit English target overrides a French client. French is used when
                     ' French is the target, or when the client is French and no English target is
                     ' set.

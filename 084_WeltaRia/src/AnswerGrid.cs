@@ -14,6 +14,8 @@ namespace WeltaRia
         public string WidthsHeader { get; set; }
         public string HeightsHeader { get; set; }
         public List<List<AnswerGridCell>> Answers { get; set; } = new List<List<AnswerGridCell>>();
+        /// <summary>The dimension that enters the size by its look (overall) dimensions beside the grid.</summary>
+        public string EnterByLookDimensionsDimensionName { get; set; }
     }
 
     /// <summary>The lines of text of a grid header.</summary>
@@ -23,6 +25,14 @@ namespace WeltaRia
 
     public class AnswerGridCell : IAnswerGridCell
     {
+        public AnswerGridCell() { }
+
+        /// <summary>A cell of that text, its image of that name drawn at that size.</summary>
+        public AnswerGridCell(string displayText, double imageWidth, double imageHeight, string imageName)
+        {
+            DisplayText = displayText; ImageWidth = imageWidth; ImageHeight = imageHeight; ImageName = imageName;
+        }
+
         public double ImageWidth { get; set; }
         public double ImageHeight { get; set; }
         public string DisplayText { get; set; }

@@ -62,6 +62,12 @@ namespace WeltaRia
             foreach (Answer a in this) a.Visible = false;
         }
 
+        /// <summary>Hides every answer but the blank ones, as the PK libraries' filtering does before it shows the valid ones.</summary>
+        public void HideAllAnswersExceptBlank()
+        {
+            foreach (Answer a in this) if (!a.IsBlankAnswer()) a.Visible = false;
+        }
+
         public int VisibleAnswerCount()
         {
             return GetVisibleAnswers().Count;

@@ -47,6 +47,9 @@ namespace WeltaRia
 
         public bool DimensionExists(string backendName) { return this[backendName] != null; }
 
+        /// <summary>Whether the dimension of that backend name exists and is shown.</summary>
+        public bool DimensionVisible(string backendName) { Dimension dimension = this[backendName]; return dimension != null && dimension.Visible; }
+
         /// <summary>The value of the dimension of that backend name; 0 when there is none.</summary>
         public float GetDimensionValue(string backendName)
         {

@@ -12,12 +12,16 @@ namespace WeltaRia
         {
         }
 
-        public DrawingSection(int drawMeNumber, string displayName, bool saveToLineItem, bool primaryOnLineItem)
+        public DrawingSection(int drawMeNumber, string displayName, bool saveToLineItem = false, bool primaryOnLineItem = false,
+            bool is3D = false, bool isWeb3D = false, bool runParametric = false)
         {
             DrawMeNumber = drawMeNumber;
             DisplayName = displayName;
             SaveToLineItem = saveToLineItem;
             PrimaryOnLineItem = primaryOnLineItem;
+            Is3D = is3D;
+            IsWeb3D = isWeb3D;
+            RunParametric = runParametric;
         }
 
         public int DrawMeNumber { get; set; }
@@ -40,6 +44,15 @@ namespace WeltaRia
         public object TELDATORModel { get; set; }
         /// <summary>The section's own picture, when it shows one.</summary>
         public System.Drawing.Image Image { get; set; }
+        /// <summary>The name of that picture; drawings of the same name and picture are shown once.</summary>
+        public string ImageName { get; set; }
+        /// <summary>The windows a model or picture drawing shows (the drawing logic merges equal drawings' windows).</summary>
+        public System.Collections.ArrayList Windows { get; set; } = new System.Collections.ArrayList();
+        /// <summary>A design point detail drawing, which the drawing logic fills instead of drawing by DrawMe number.</summary>
+        public bool DesignPointDetail { get; set; }
+        /// <summary>Whether the configurator's standard rule decides if this drawing shows its dimensions; else HideDimensionLinesOnDEC does.</summary>
+        public bool UseStandardLogicForWhetherToDisplayDimensions { get; set; }
+        public bool HideDimensionLinesOnDEC { get; set; }
 
         /// <summary>The application's default drawing: DrawMe number 0, saved to the line item.</summary>
         public static DrawingSection GetApplicationDefault(string displayName, int displayOrder)

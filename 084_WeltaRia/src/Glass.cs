@@ -33,6 +33,8 @@ namespace WeltaRia
         /// <summary>The side the glass shape faces (the bill of materials PK library reads it with GlassShape).</summary>
         public FacingTypes GlassFacing { get; set; }
         public SegmentList DOSegments { get; set; } = new SegmentList();
+        /// <summary>The glass's inner and outer boundaries (059's standard-window filter clears them with the segments).</summary>
+        public OffsetList Offsets { get; set; } = new OffsetList();
         public string DisplayName { get; set; }
         public bool DrawOrNot { get; set; } = true;
         public QuestionList Questions { get; set; } = new QuestionList();

@@ -37,6 +37,9 @@ namespace WeltaRia
         public int WSID { get; set; }
         public string DisplayName { get; set; } = string.Empty;
         public string VisualIndicator { get; set; }
+        /// <summary>The mull's performance ratings and whether the performance tab shows them (as a window's).</summary>
+        public PerformanceRatingValueList PerformanceRatingValues { get; set; }
+        public PerformanceDataVisibility DisplayPerformanceData { get; set; }
         public MullOrientations MullOrientation { get; set; }
         public MullTypes MullType { get; set; }
         public MullQuestionTypes QuestionType { get; set; }
@@ -79,6 +82,8 @@ namespace WeltaRia
         public Answer CurrentAnswer { get; set; }
         public AnswerList Answers { get; set; } = new AnswerList();
         public MullOption SelectedMullOption { get; set; }
+        /// <summary>The selected option's backend name; empty with none selected.</summary>
+        public string SelectedMullOptionBackendName => SelectedMullOption?.BackendName ?? string.Empty;
         public List<MullOption> MullOptions { get; set; } = new List<MullOption>();
         /// <summary>Mull option ID to the List&lt;int&gt; of its question IDs.</summary>
         public System.Collections.Hashtable MullOptionToQuestions { get; set; }
@@ -212,6 +217,39 @@ namespace WeltaRia
                 else
                     Questions.Add(loaded);
             }
+        }
+
+        /// <summary>The name of the path a shaped mull is drawn along; null for a straight one.</summary>
+        public string PathName { get; set; }
+
+        /// <summary>Whether this mull and the other have a unit on their left (right, top, bottom) in common.</summary>
+        public bool SharesLeftWindow(Mull other) { return Shares(LeftWindows, other.LeftWindows); }
+        public bool SharesRightWindow(Mull other) { return Shares(RightWindows, other.RightWindows); }
+        public bool SharesTopWindow(Mull other) { return Shares(TopWindows, other.TopWindows); }
+        public bool SharesBottomWindow(Mull other) { return Shares(BottomWindows, other.BottomWindows); }
+
+        /// <summary>Whether a unit on this mull's left (right) and one on the other's are stacked on one horizontal mull.</summary>
+        public bool AreLeftWindowsHorizontallyMulled(Mull other) { return Mulled(LeftWindows, other.LeftWindows, MullOrientations.Horizontal); }
+        public bool AreRightWindowsHorizontallyMulled(Mull other) { return Mulled(RightWindows, other.RightWindows, MullOrientations.Horizontal); }
+        /// <summary>Whether a unit above (below) this mull and one above (below) the other stand side by side on one vertical mull.</summary>
+        public bool AreTopWindowsVerticallyMulled(Mull other) { return Mulled(TopWindows, other.TopWindows, MullOrientations.Vertical); }
+        public bool AreBottomWindowsVerticallyMulled(Mull other) { return Mulled(BottomWindows, other.BottomWindows, MullOrientations.Vertical); }
+
+        private static bool Shares(MulledList mine, MulledList theirs)
+        {
+            return mine.Exists(u => theirs.Exists(t => t.ID == u.ID));
+        }
+
+        private static bool Mulled(MulledList mine, MulledList theirs, MullOrientations orientation)
+        {
+            foreach (IMulled u in mine)
+                foreach (IMulled t in theirs)
+                    foreach (MullList mulls in new[] { u.TopMulls, u.BottomMulls, u.LeftMulls, u.RightMulls })
+                        if (mulls != null)
+                            foreach (Mull m in mulls)
+                                if (m.MullOrientation == orientation && (m.LeftWindows.Contains(t) || m.RightWindows.Contains(t) || m.TopWindows.Contains(t) || m.BottomWindows.Contains(t)))
+                                    return true;
+            return false;
         }
 
         /// <summary>The shape a shaped mull is drawn with (a Slope, PointTop or Radius), null for a straight one.</summary>

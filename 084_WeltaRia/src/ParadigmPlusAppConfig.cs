@@ -81,6 +81,33 @@ namespace WeltaRia
         public bool WindowGrilleAppsAndGrillePatternsContainGenericObjects { get; set; }
         public ZALDETIA.CommonLibrary.SharedDatabasesForTerminalServices SharedDatabasesForTerminalServices { get; set; }
         public bool UseSharedAppFolderForTerminalServices { get; set; }
+        // Settings the older DEC controls and the stained glass configurator read (243).
+        public bool AllNamesCapitalized { get; set; }
+        public bool UseUnderscore { get; set; }
+        public bool AllowLocalChanges { get; set; }
+        public bool AllowRotationInRenderControl { get; set; }
+        public bool EnableVectorDrawLib { get; set; }
+        public bool ExportPolylineAsLineArcs { get; set; }
+        public string LogoName { get; set; }
+        public string BannerName { get; set; }
+        public string BoxOrChannelTerm { get; set; }
+        public double CamingDistanceFromBox { get; set; }
+        public bool CamingIDLayer { get; set; }
+        public bool CanAddClusters { get; set; }
+        public bool ConstructionLine { get; set; }
+        public string DefaultSpaceGap { get; set; }
+        public bool ShowSpaceGap { get; set; }
+        public bool GlassGapFixed { get; set; }
+        public float GlassGap { get; set; }
+        public bool RemoveSpacerCornerCut { get; set; }
+        public bool CombineAllDimensionsWithQuestions { get; set; }
+        public int CommentRoomFieldLength { get; set; }
+        public bool GrillePatternBackgroundIndication { get; set; }
+        public bool MeasurementsUseFixedPositions { get; set; }
+        public bool ShowWrappingQuestionsWithAllUnits { get; set; }
+        // Where terminal-server sessions keep their databases, and the lowest PK version whose database they share (059's ConfiguratorFilePaths).
+        public string TerminalServerDatabaseDirectory { get; set; }
+        public int TerminalServicesSharedPKDatabaseMinimumPKVersion { get; set; } = -1;
         public bool EnableMarketingText { get; set; }
         public bool UseTokenFiltering { get; set; }
         public bool UseRaptorDB { get; set; }
@@ -115,6 +142,11 @@ namespace WeltaRia
         public bool CloneBeforeHashing { get; set; }
         public bool ApplyUnansweredInsteadOfDefaultAnswer { get; set; }
         public bool AlternateValuesEnabled { get; set; }
+        /// <summary>The unit a dimension's alternate value is shown in (MILLIMETERS, CENTIMETERS, METERS, INCHES, YARDS, FEET,
+        /// FEETANDINCHES), whether as a fraction, and the fraction's tolerance (the PK libraries' dimension display).</summary>
+        public string AlternateUOM { get; set; } = string.Empty;
+        public bool ShowAlternateUOMAsFractional { get; set; }
+        public float AlternateUOMFractionalTolerance { get; set; }
         public string AllowedCharactersRegEx { get; set; } = string.Empty;
         public string CustomDimensionNameWidth { get; set; } = string.Empty;
         public string CustomDimensionNameHeight { get; set; } = string.Empty;
@@ -259,5 +291,21 @@ namespace WeltaRia
         public ConfiguratorTitleDisplayOptions ConfiguratorTitleDisplayOptions { get; set; }
         /// <summary>The names the tip-to-tip measurement types are shown by.</summary>
         public TipToTipTypesWrapperList TipToTipTypesWrapper { get; set; } = new TipToTipTypesWrapperList();
+        // The configurator screens' settings (132): image sizes in pixels, texts, and switches.
+        public int AnswerImageSize { get; set; } = 64;
+        public int StepAnswerImageSize { get; set; } = 64;
+        public int StepAnswerImageSmallSize { get; set; } = 32;
+        public int StepProductImageSize { get; set; } = 128;
+        public bool AlwaysMaximizeConfigurator { get; set; }
+        public bool AutoBuildAssessmentConfiguration { get; set; }
+        public bool UseDisplayNameForGrillePatternQuestionChanges { get; set; }
+        /// <summary>The drawing's background image settings, as the render control reads them; empty for none.</summary>
+        public string CustomRenderBackgroundImage { get; set; } = string.Empty;
+        public string CustomerPricingLabelText { get; set; } = string.Empty;
+        public string InvalidCustomerPriceMessage { get; set; } = string.Empty;
+        public string DefaultIconLegendText { get; set; } = string.Empty;
+        public string DefaultIconTooltip { get; set; } = string.Empty;
+        public string DefaultInfolinkIconURL { get; set; } = string.Empty;
+        public string InfoLinkDefaultToolTipMessageQuestion { get; set; } = string.Empty;
     }
 }

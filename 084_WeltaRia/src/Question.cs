@@ -39,7 +39,13 @@ namespace WeltaRia
         Dropdown = 6,
         FreeEntryNumeric = 7,
         List = 8,
-        OpenText = 9
+        OpenText = 9,
+        // Named by the configurator's screens (132).
+        DropDown = 10,
+        Qty = 11,
+        QtyOptions = 12,
+        QtyText = 13,
+        Text = 14
     }
 
     /// <summary>

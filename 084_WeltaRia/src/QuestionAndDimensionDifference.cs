@@ -128,7 +128,12 @@ namespace WeltaRia
     {
         Custom,
         Cabinet,
-        Sash
+        Sash,
+        // Named by the older DEC controls (243).
+        TDU = 3,
+        Standard = 4,
+        Cutted = 5,
+        Cameed = 6
     }
 
     public enum SynchronizationContext

@@ -127,6 +127,12 @@ namespace WeltaRia
 			get { return m_oParadigmPlusAppConfig; }
 		}
 
+		/// <summary>The same typed configuration, under the name the generated PK scripts read it by.</summary>
+		public ParadigmPlusAppConfig SeldaVexAppConfig
+		{
+			get { return m_oParadigmPlusAppConfig; }
+		}
+
 		public override sealed Boolean RemoteMode { get; set; }
 
 		public override sealed bool DebugMode

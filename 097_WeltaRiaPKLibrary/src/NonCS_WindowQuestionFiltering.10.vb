@@ -28,7 +28,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
                         ' rounded.
                         Dim HeadLengthVal As Single = WindowWidth * 0.75
                         If WindowWidth > 1 Then
-                            Dim RoundedValue As Single = Round(HeadLengthVal, 1, GeneralMath.RoundDirection.Up)
+                            Dim RoundedValue As Single = GeneralMath.Round(HeadLengthVal, 1, GeneralMath.RoundDirection.Up)
                             ' The rounded value is kept only while it stays below the base.
                             ' Otherwise the unrounded 75% stands.
                             If RoundedValue < WindowWidth Then
@@ -50,7 +50,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
                                 ' value is not checked against the height.
                                 Dim ShortSideVal As Single = WindowHeight * 0.75
                                 If WindowHeight > 1 Then
-                                    ShortSideVal = Round(ShortSideVal, 1, GeneralMath.RoundDirection.Up)
+                                    ShortSideVal = GeneralMath.Round(ShortSideVal, 1, GeneralMath.RoundDirection.Up)
                                 End If
                                 ADP.ShortSide = ShortSideVal
                             End If
@@ -63,7 +63,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
                     If WindowHeight > 0 Then
                         Dim HorizontalDistanceVal As Single = WindowHeight * 0.25
                         If WindowHeight > 1 Then
-                            HorizontalDistanceVal = Round(HorizontalDistanceVal, 1, GeneralMath.RoundDirection.up)
+                            HorizontalDistanceVal = GeneralMath.Round(HorizontalDistanceVal, 1, GeneralMath.RoundDirection.up)
                         End If
 
                         ADP.HorizontalDistance = HorizontalDistanceVal
@@ -316,6 +316,14 @@ Partial Public Class NonCS_WindowQuestionFiltering
     End Sub
 
     Protected Overridable Sub ADPDeterminingSyncingRequiredForQuestion(ByVal sender As Object, ByVal e As AAdvacnedDrawingParametric.DeterminingQuestionSyncRequiredEventArgs)
+
+    End Sub
+
+    Protected Overridable Sub ADPSyncingFromAssignedOther(ByVal sender As Object, ByVal e As AAdvacnedDrawingParametric.OtherSyncEventArgs)
+
+    End Sub
+
+    Protected Overridable Sub ADPDeterminingSyncingRequiredForOther(ByVal sender As Object, ByVal e As AAdvacnedDrawingParametric.DeterminingOtherSyncRequiredEventArgs)
 
     End Sub
 #End Region

@@ -30,7 +30,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
                                             ByVal window As AWindow) As Boolean
 
         Dim bValueChanged As Boolean = False
-        Dim GrooveAdorner As ParadigmPlus.GrooveAdorner = Nothing
+        Dim GrooveAdorner As GrooveAdorner = Nothing
         Dim q As Question = Nothing
 
         GrooveAdorner = TryCast(GrooveAdornerADP, GrooveAdorner)
@@ -210,8 +210,8 @@ Partial Public Class NonCS_WindowQuestionFiltering
                                             ByVal window As AWindow) As Boolean
 
         Dim bValueChanged As Boolean = False
-        Dim ClavosAdorner As ParadigmPlus.ClavosAdorner = Nothing
-        Dim GrooveAdorner As ParadigmPlus.GrooveAdorner = Nothing
+        Dim ClavosAdorner As ClavosAdorner = Nothing
+        Dim GrooveAdorner As GrooveAdorner = Nothing
         Dim q As Question = Nothing
 
         Dim adp As AAdvacnedDrawingParametric = Nothing
@@ -248,7 +248,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
                     Case "Square Clavos"
                         clavosType = ClavosAdorner.ClavosTypes.Square
                     Case "Circle Clavos"
-                        clavosType = ClavosAdorner.ClavosTypes.Circle
+                        clavosType = ClavosAdorner.ClavosTypes.Round
                 End Select
 
                 If ClavosAdorner.CalculationSpecifications.ClavosType <> clavosType Then

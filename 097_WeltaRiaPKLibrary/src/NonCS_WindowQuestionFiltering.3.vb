@@ -587,7 +587,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
             Dim customQuestion As Question = Nothing
             Dim w As AWindow = window
             Do
-                customQuestion = w.QuestionGroups.FindQuestion(Nothing)
+                customQuestion = w.QuestionGroups.FindQuestion(CStr(Nothing))
                 w = w.ParentWindow
             Loop While customQuestion Is Nothing And w IsNot Nothing
 

@@ -534,7 +534,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
 
         ' The window and the ADP are linked both ways: the window holds the ADP as
         ' IDisposable, and the ADP holds the window as AssignedWindow.
-        ZALDETIA.Components.ParadigmPlusExtras.LogFileUtilities.StatusLogging.WriteSimpleLogMessage("[Stile & Rail Door Logging]:  <InitializeNewADP(AWindow, AAdvacnedDrawingParametric)> - Start")
+        StatusLogging.WriteSimpleLogMessage("[Stile & Rail Door Logging]:  <InitializeNewADP(AWindow, AAdvacnedDrawingParametric)> - Start")
 
         'set the passed adp to the window's adp
         window.ADP = CType(adp, IDisposable)
@@ -556,7 +556,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
         ' The event handler is added last, after the window, shape and parent are all set.
         AddADPEventHandler(adp)
 
-        ZALDETIA.Components.ParadigmPlusExtras.LogFileUtilities.StatusLogging.WriteSimpleLogMessage("[Stile & Rail Door Logging]:  <InitializeNewADP(AWindow, AAdvacnedDrawingParametric)> - End")
+        StatusLogging.WriteSimpleLogMessage("[Stile & Rail Door Logging]:  <InitializeNewADP(AWindow, AAdvacnedDrawingParametric)> - End")
 
     End Sub
 
@@ -565,13 +565,13 @@ Partial Public Class NonCS_WindowQuestionFiltering
     ''' window or parent parametric is set.
     ''' </summary>
     Private Sub InitializeNewADP(ByVal windowset As WeltaRia.AWindowset, ByVal adp As AAdvacnedDrawingParametric)
-        ZALDETIA.Components.ParadigmPlusExtras.LogFileUtilities.StatusLogging.WriteSimpleLogMessage("[Stile & Rail Door Logging]:  <InitializeNewADP(AWindowset, AAdvacnedDrawingParametric)> - Start")
+        StatusLogging.WriteSimpleLogMessage("[Stile & Rail Door Logging]:  <InitializeNewADP(AWindowset, AAdvacnedDrawingParametric)> - Start")
         windowset.ADP = CType(adp, IDisposable)
 
         adp.Shape = windowset.Shape
 
         AddADPEventHandler(adp)
-        ZALDETIA.Components.ParadigmPlusExtras.LogFileUtilities.StatusLogging.WriteSimpleLogMessage("[Stile & Rail Door Logging]:  <InitializeNewADP(AWindowset, AAdvacnedDrawingParametric)> - End")
+        StatusLogging.WriteSimpleLogMessage("[Stile & Rail Door Logging]:  <InitializeNewADP(AWindowset, AAdvacnedDrawingParametric)> - End")
     End Sub
 
     ''' <summary>
@@ -580,7 +580,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
     ''' </summary>
     Protected Sub InitializeNewSpecialPanelADP(ByVal window As WeltaRia.AWindow, _
             ByVal adp As AAdvacnedDrawingParametric, ByVal SpecialType As SpecialConfigurationParametric.StandardSpecialTypes)
-        ZALDETIA.Components.ParadigmPlusExtras.LogFileUtilities.StatusLogging.WriteSimpleLogMessage("[Stile & Rail Door Logging]:  <InitializeNewSpecialPanelADP(AWindow, AAdvacnedDrawingParametric, SpecialConfigurationParametric)> - Start")
+        StatusLogging.WriteSimpleLogMessage("[Stile & Rail Door Logging]:  <InitializeNewSpecialPanelADP(AWindow, AAdvacnedDrawingParametric, SpecialConfigurationParametric)> - Start")
         ' This must run first so that adp.ParentParametric already holds the parent window's
         ' container when it is copied to the wrapper.
         InitializeNewADP(window, adp)
@@ -598,7 +598,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
         'Set containment properties
         adp.ParentParametric = SnRSpecial
 
-        ZALDETIA.Components.ParadigmPlusExtras.LogFileUtilities.StatusLogging.WriteSimpleLogMessage("[Stile & Rail Door Logging]:  <InitializeNewSpecialPanelADP(AWindow, AAdvacnedDrawingParametric, SpecialConfigurationParametric)> - End")
+        StatusLogging.WriteSimpleLogMessage("[Stile & Rail Door Logging]:  <InitializeNewSpecialPanelADP(AWindow, AAdvacnedDrawingParametric, SpecialConfigurationParametric)> - End")
     End Sub
 
     ''' <summary>

@@ -754,7 +754,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
             Dim results As New LinkedList(Of String())(DataAccess.LookupQAFilteringTable(params.GroupID))
 
             'Sort order of combination questions based on their filtering order to avoid conflicts
-            For Each combinationQInfo As CombinationQuestionInfo In params.Questions.OrderBy(Function(tpl) tpl.QuestionSource).ThenBy(Function(tpl) tpl.FilteringOrder)
+            For Each combinationQInfo As CombinationQuestionInfo In params.Questions.OrderBy(Function(tpl) tpl.QuestionSource).ThenBy(Function(tpl) tpl.QuestionOrder)
 
                 'Filter individual combination question based on its related combination filtering 
                 FilterCombinationQuestions(results, infoToQuestions(combinationQInfo.Key), params.Questions.IndexOf(combinationQInfo)) 'PWS-51083 - passing index also to the filtering function which will be used in Relationship Questions filtering

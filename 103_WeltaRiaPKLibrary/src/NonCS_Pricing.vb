@@ -565,7 +565,7 @@ Public Class NonCS_Pricing
     ''' </summary>
     Public Sub AddPricingHistory(ByVal ModName As String, _
                                  ByVal AfterValue As Single, _
-                                 ByVal UnitNumber As Single, _
+                                 Optional ByVal UnitNumber As Single = -1, _
                                  Optional ByVal SubUnitNumber As Single = -1, _
                                  Optional ByVal Type As SubUnitTypes = CType(-1, SubUnitTypes), _
                                  Optional ByVal MullNumber As Single = -1, _
@@ -1545,13 +1545,13 @@ Public Class NonCS_Pricing
     ''' <summary>
     ''' Nothing counts as not visible.
     ''' </summary>
-    Public Function IsVisible(ByVal Question As Question) As Boolean
+    Public Shared Function IsVisible(ByVal Question As Question) As Boolean
         If Question Is Nothing Then Return False
 
         Return Question.Visible
     End Function
 
-    Public Function IsVisible(ByVal Dimension As Dimension) As Boolean
+    Public Shared Function IsVisible(ByVal Dimension As Dimension) As Boolean
         If Dimension Is Nothing Then Return False
 
         Return Dimension.Visible
@@ -1893,10 +1893,10 @@ Public Class NonCS_Pricing
         CatalogListPrice = 0
         Discount = 1
         Promotion = 2
-        ' Members the PK libraries name (appended).
-        None = 3
-        Standard = 4
-        Misc = 5
+        ' The generated price books' names for their list price mods.
+        None = CatalogListPrice
+        Standard = CatalogListPrice
+        Misc = CatalogListPrice
     End Enum
 
     ''' <summary>

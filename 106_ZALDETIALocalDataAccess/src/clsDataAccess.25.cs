@@ -777,10 +777,9 @@ namespace ZALDETIA.LocalDataAccess {
 
                         // start loading line items
                         foreach (string file in fileList) {
-                            // The file name after the last backslash must parse as a Guid. Files
-                            // with other names fail in the constructor and are skipped without
-                            // error.
-                            string id = file.Substring(file.LastIndexOf("\\") + 1);
+                            // The file name must parse as a Guid. Files with other names fail in
+                            // the constructor and are skipped without error.
+                            string id = Path.GetFileName(file);
                             Guid lID = Guid.Empty;
                             try { lID = new Guid(id); }
                             catch { }

@@ -8,6 +8,8 @@ namespace ZALDETIA.CommonLibrary
         // Members the business logic names (appended).
         Dimension = Dimensions,
         Normal = 2,
-        REGULAR = 3
+        REGULAR = 3,
+        // Named by the configurator's screens (132).
+        DimensionColumn = 4
     }
 }

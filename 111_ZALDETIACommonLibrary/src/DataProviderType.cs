@@ -36,6 +36,8 @@ namespace ZALDETIA.CommonLibrary
         Sdf = SQLCE,
         SqlCe35 = SQLCE,
         ProviderType_SQLite = SQLite,
-        SqlClient = SqlServer
+        SqlClient = SqlServer,
+        // 059's ConfiguratorFilePaths: the provider of a brand's compact PK database, SQLite here.
+        SQLCompact = SQLite
     }
 }

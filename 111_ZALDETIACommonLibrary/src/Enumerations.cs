@@ -121,7 +121,9 @@ namespace ZALDETIA.CommonLibrary
         SqlToAccess = 16,
         Sql_To_Access_Databases = SqlToAccess,
         // Use power of 2 values for each database name 
-        SqlServerAndSharedPKFile = 32
+        SqlServerAndSharedPKFile = 32,
+        // 059's ConfiguratorFilePaths names the PK database's flag.
+        PKDatabase = PK
     }
 
     /// <summary>
@@ -264,7 +266,20 @@ namespace ZALDETIA.CommonLibrary
         // Named by the line configurators (139, 225, 254).
         NonStop = None, PriceStop = 126, StopBeforeAndAfter = 127,
         // Named by 138.
-        estNoStop = None
+        estNoStop = None,
+        // Named by the older DEC controls (243).
+        normal = None,
+        Warning = 128,
+        // Named by the configurator's screens (132).
+        CWFIX = 129,
+        SoftAlert = 130,
+        WRFIX = 131,
+        // Members the brickmould PK library (008, 184) names (appended).
+        Fatal = 132,
+        Green = 133,
+        NA = 134,
+        Recommended = 135,
+        Resolving = 136,
     }
 
     public enum TransactionStatuses
@@ -477,6 +492,8 @@ namespace ZALDETIA.CommonLibrary
         Assessments = 128, LineItem = 256,
         // appended for 078 MasterControlQoute (h078b)
         Quoting = 512,
+        // Named by the configurator's screens (132).
+        AssessmentModeFinish = 1024, RollOver = 2048,
     }
 
     public enum WPFTextAlignment

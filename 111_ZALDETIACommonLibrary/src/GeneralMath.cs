@@ -810,7 +810,7 @@ namespace ZALDETIA.CommonLibrary
         /// <summary>
         /// Formats inches as feet, inches and fraction, e.g. 30.5 with 0.25 gives "2' 6 1/2\"".
         /// </summary>
-        public static string GetFeetInchesAndFraction(float origvalin, float Tolerance, RoundDirection RoundDirection)
+        public static string GetFeetInchesAndFraction(float origvalin, float Tolerance, RoundDirection RoundDirection = RoundDirection.Nearest)
         {
 
             int inches;

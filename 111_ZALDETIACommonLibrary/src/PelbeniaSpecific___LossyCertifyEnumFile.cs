@@ -669,6 +669,15 @@ namespace ZALDETIA.CommonLibrary
 	    mtMillimeters = 148,
 		// Named by 139 (ProductConfigurator360's backend measurement).
 		Exact = 149,
+		// Named by the configurator's screens (132).
+		Inch = 150,
+		// Named by the older DEC controls (243).
+		INCH_DECIMAL = ImperialInches,
+		// 059's ConfiguratorEDI names the inch measure of an order.
+		SAE = Imperial,
+		// Named by the room configurator (193): millimetres are the metric measure.
+		Millimetre = Metric,
+		Double = 151
 	}
 
 	public enum MeasurementTypesFractionTolerance
@@ -684,6 +693,8 @@ namespace ZALDETIA.CommonLibrary
 		// Named by 225 (the manual line form).
 		Thirtysecond = ThirtyTwo,
 		Sixtyfourth = SixtyFour,
+		// Named by the older DEC controls (243).
+		_64 = SixtyFour
 	}
 
 	public enum MessageEncodingType
@@ -1305,7 +1316,11 @@ namespace ZALDETIA.CommonLibrary
 		GrilleEngineDLL = GrilleEngine,
 		PKLibraryDLL = PKLibrary,
 		LibraryDLL = Library,
-		CommonClass = Common
+		CommonClass = Common,
+		// Named by 059's LoadTestHarnessPKDLLInfo (the PK folder's subfolders: w, ws, common, ga, gp, p, ge, library PK*.dll, windowgroup, wrap).
+		PPlusApplication = Window, PKProductConfiguration = Windowset, PKCommon = Common, PKGrilleApplication = GrilleApp,
+		PKGrilleProcedure = GrillePattern, PKProcedure = Parametric, PProcedureApplicationObject = GrilleEngine,
+		PPlusApplicationObject = Library, PKWindowgroupApplication = WindowGroup, PKWrapApplication = Wrap
 	}
 
 	/// <summary>
@@ -1493,6 +1508,9 @@ namespace ZALDETIA.CommonLibrary
 		CutLength = 2,
 		UnitOfMeasure = Resell,
 		Unknown = None,
+		// Members the configurator's screens name (appended).
+		List = 3,
+		Quote = 4
 	}
 
 
@@ -2165,12 +2183,12 @@ namespace ZALDETIA.CommonLibrary
 	{
 		SingleQuote,
 		MultiQuote,
-		UD,
+		// Named by 106 (its single-quote report filter), 174 (SelectReport's current and all quotes) and 009 (Form1).
+		UD = SingleQuote,
 		OneQuote = SingleQuote,
 		MultipleQuotes = MultiQuote,
-		CURRENT_QUOTE = 3,
-		ALL_QUOTES = 4,
-		// Named by 009 (Form1).
+		CURRENT_QUOTE = SingleQuote,
+		ALL_QUOTES = MultiQuote,
 		Single = SingleQuote,
 		// Named by 062 (SchedulerActiveReport: a scheduler report picks its quotes by its own logic).
 		ByLogic = 5

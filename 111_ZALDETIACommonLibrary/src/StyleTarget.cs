@@ -67,6 +67,20 @@ namespace ZALDETIA.CommonLibrary
         // Named by 009 (WeltaRia.ClientApplication).
         BackgroundImage = 104, BackgroundPattern = 105, Container = 106, EZGlyphButton = 107, Field = 108, LargeModal = 109, MenuTileButton = 110, Panel = 111, RowBar = 112, TouchQuote = 113, TouchQuoteDateFieldTextBlock = 114, TouchQuoteFieldTextBlock = 115, TouchQuoteForWindowsOSQuoteTileContextMenu = 116, TouchQuoteImage = 117, TouchQuoteTextBox = 118, User_Control = UserControl, ucQuoteList = 119, ucTouchQuoteForWindowsOSQuoteReference = 120,
         // Named by 029 (ucLineItemNotes: the note buttons' styles).
-        Background = 121
+        Background = 121,
+        // Named by the configurator's screens (132).
+        Column = 122,
+        ColumnHeader = 123,
+        ConfiguratorTab = 124,
+        Control = 125,
+        HeaderImage = 126,
+        ImageBasedButton = 127,
+        ImageBasedButtonLabel = 128,
+        ImageControl = 129,
+        List = 130,
+        ListColumn = 131,
+        RightReference = 132,
+        Row = 133,
+        Text = 134
     }
 }

@@ -15,6 +15,12 @@ namespace ZALDETIA.CommonLibrary
         public static extern int GetWindowLong(IntPtr hWnd, int nIndex);
 
         [DllImport("user32.dll")]
+        public static extern int SetWindowLong(IntPtr hWnd, int nIndex, int dwNewLong);
+
+        [DllImport("user32.dll")]
+        public static extern bool GetWindowRect(IntPtr hWnd, out RECT lpRect);
+
+        [DllImport("user32.dll")]
         public static extern bool EnableWindow(IntPtr hWnd, bool bEnable);
 
         [DllImport("gdi32.dll")]
@@ -302,7 +308,7 @@ namespace ZALDETIA.CommonLibrary
         }
 
         /// <summary>Makes the window handle the owner of a WPF window (031's part selector dialogs).</summary>
-        public static void SetWPFWindowWithParentHandle(System.Windows.Window window, IntPtr parentHandle)
+        public static void SetWPFWindowWithParentHandle(this System.Windows.Window window, IntPtr parentHandle)
         {
             new System.Windows.Interop.WindowInteropHelper(window).Owner = parentHandle;
         }

@@ -82,7 +82,7 @@ Partial Public Class GeneratedScript_WindowQuestionFiltering
 
                     ' History is written only when the answer was just hidden and script history
                     ' may be viewed.
-                    AddQAScriptHistory(QAScriptNumber:=64307, QAQuestionCategory:="Frame", QAQuestionName:="Sill Depth", QAAnswerName:="4 9/16""", QAHistoryActions:=QAHistoryActions.FilteredAnswer, QAOtherInfo:="", oWindow:=winProps.oWindow)
+                    AddQAScriptHistory(ruleID:=64307, QuestionGroup:="Frame", Question:="Sill Depth", Answer:="4 9/16""", Action:=QAHistoryActions.FilteredAnswer, Value:="", context:=winProps.oWindow)
 
 
                 End If
@@ -104,7 +104,7 @@ OrElse winProps.QV119_Frame_JambWidthFloatValue > 5.8125 Then
 
                 If ParadigmPlusAppConfig.CanViewQAScriptHistory Then
 
-                    AddQAScriptHistory(QAScriptNumber:=64309, QAQuestionCategory:="Frame", QAQuestionName:="Sill Depth", QAAnswerName:="5 13/16"" (w/ 1 1/4"" Extended Sill)", QAHistoryActions:=QAHistoryActions.FilteredAnswer, QAOtherInfo:="", oWindow:=winProps.oWindow)
+                    AddQAScriptHistory(ruleID:=64309, QuestionGroup:="Frame", Question:="Sill Depth", Answer:="5 13/16"" (w/ 1 1/4"" Extended Sill)", Action:=QAHistoryActions.FilteredAnswer, Value:="", context:=winProps.oWindow)
 
 
                 End If
@@ -123,7 +123,7 @@ OrElse winProps.QV106_Frame_BaseJambDepthFloatValue > 6.0625 Then
 
                 If ParadigmPlusAppConfig.CanViewQAScriptHistory Then
 
-                    AddQAScriptHistory(QAScriptNumber:=72901, QAQuestionCategory:="Frame", QAQuestionName:="Sill Depth", QAAnswerName:="6 1/16"" (w/ 1 1/2"" Extended Sill)", QAHistoryActions:=QAHistoryActions.FilteredAnswer, QAOtherInfo:="", oWindow:=winProps.oWindow)
+                    AddQAScriptHistory(ruleID:=72901, QuestionGroup:="Frame", Question:="Sill Depth", Answer:="6 1/16"" (w/ 1 1/2"" Extended Sill)", Action:=QAHistoryActions.FilteredAnswer, Value:="", context:=winProps.oWindow)
 
 
                 End If
@@ -138,7 +138,7 @@ OrElse winProps.QV106_Frame_BaseJambDepthFloatValue > 6.0625 Then
 
                 If ParadigmPlusAppConfig.CanViewQAScriptHistory Then
 
-                    AddQAScriptHistory(QAScriptNumber:=64310, QAQuestionCategory:="Frame", QAQuestionName:="Sill Depth", QAAnswerName:="6 9/16""", QAHistoryActions:=QAHistoryActions.FilteredAnswer, QAOtherInfo:="", oWindow:=winProps.oWindow)
+                    AddQAScriptHistory(ruleID:=64310, QuestionGroup:="Frame", Question:="Sill Depth", Answer:="6 9/16""", Action:=QAHistoryActions.FilteredAnswer, Value:="", context:=winProps.oWindow)
 
 
                 End If
@@ -160,7 +160,7 @@ OrElse winProps.QV47_UnitType_MullingConstructionMethodAnswer = "Box to Box - Mo
 
                 If ParadigmPlusAppConfig.CanViewQAScriptHistory Then
 
-                    AddQAScriptHistory(QAScriptNumber:=64311, QAQuestionCategory:="Frame", QAQuestionName:="Sill Depth", QAAnswerName:="7 13/16"" LP (w/ 3 1/4"" Extended Sill)", QAHistoryActions:=QAHistoryActions.FilteredAnswer, QAOtherInfo:="", oWindow:=winProps.oWindow)
+                    AddQAScriptHistory(ruleID:=64311, QuestionGroup:="Frame", Question:="Sill Depth", Answer:="7 13/16"" LP (w/ 3 1/4"" Extended Sill)", Action:=QAHistoryActions.FilteredAnswer, Value:="", context:=winProps.oWindow)
 
 
                 End If
@@ -177,7 +177,7 @@ OrElse winProps.QV47_UnitType_MullingConstructionMethodAnswer = "Box to Box - Mo
 
                 If ParadigmPlusAppConfig.CanViewQAScriptHistory Then
 
-                    AddQAScriptHistory(QAScriptNumber:=73180, QAQuestionCategory:="Frame", QAQuestionName:="Sill Depth", QAAnswerName:="8 1/16"" (w/ 3 1/2"" Extended Sill)", QAHistoryActions:=QAHistoryActions.FilteredAnswer, QAOtherInfo:="", oWindow:=winProps.oWindow)
+                    AddQAScriptHistory(ruleID:=73180, QuestionGroup:="Frame", Question:="Sill Depth", Answer:="8 1/16"" (w/ 3 1/2"" Extended Sill)", Action:=QAHistoryActions.FilteredAnswer, Value:="", context:=winProps.oWindow)
 
 
                 End If
@@ -209,7 +209,7 @@ OrElse winProps.QV47_UnitType_MullingConstructionMethodAnswer = "Box to Box - Mo
 
                 If ParadigmPlusAppConfig.CanViewQAScriptHistory Then
 
-                    AddQAScriptHistory(QAScriptNumber:=64362, QAQuestionCategory:="Frame", QAQuestionName:="Sill Depth", QAAnswerName:="4 9/16""", QAHistoryActions:=QAHistoryActions.FilteredAnswer, QAOtherInfo:="", oWindow:=winProps.oWindow)
+                    AddQAScriptHistory(ruleID:=64362, QuestionGroup:="Frame", Question:="Sill Depth", Answer:="4 9/16""", Action:=QAHistoryActions.FilteredAnswer, Value:="", context:=winProps.oWindow)
                 End If
             End If
 
@@ -220,7 +220,7 @@ OrElse winProps.QV47_UnitType_MullingConstructionMethodAnswer = "Box to Box - Mo
 
                 If ParadigmPlusAppConfig.CanViewQAScriptHistory Then
 
-                    AddQAScriptHistory(QAScriptNumber:=64364, QAQuestionCategory:="Frame", QAQuestionName:="Sill Depth", QAAnswerName:="5 13/16"" (w/ 1 1/4"" Extended Sill)", QAHistoryActions:=QAHistoryActions.FilteredAnswer, QAOtherInfo:="", oWindow:=winProps.oWindow)
+                    AddQAScriptHistory(ruleID:=64364, QuestionGroup:="Frame", Question:="Sill Depth", Answer:="5 13/16"" (w/ 1 1/4"" Extended Sill)", Action:=QAHistoryActions.FilteredAnswer, Value:="", context:=winProps.oWindow)
 
 
                 End If
@@ -238,7 +238,7 @@ OrElse winProps.QV47_UnitType_MullingConstructionMethodAnswer = "Box to Box - Mo
 
                 If ParadigmPlusAppConfig.CanViewQAScriptHistory Then
 
-                    AddQAScriptHistory(QAScriptNumber:=72902, QAQuestionCategory:="Frame", QAQuestionName:="Sill Depth", QAAnswerName:="6 1/16"" (w/ 1 1/2"" Extended Sill)", QAHistoryActions:=QAHistoryActions.FilteredAnswer, QAOtherInfo:="", oWindow:=winProps.oWindow)
+                    AddQAScriptHistory(ruleID:=72902, QuestionGroup:="Frame", Question:="Sill Depth", Answer:="6 1/16"" (w/ 1 1/2"" Extended Sill)", Action:=QAHistoryActions.FilteredAnswer, Value:="", context:=winProps.oWindow)
 
 
                 End If
@@ -256,7 +256,7 @@ OrElse winProps.QV47_UnitType_MullingConstructionMethodAnswer = "Box to Box - Mo
 
                 If ParadigmPlusAppConfig.CanViewQAScriptHistory Then
 
-                    AddQAScriptHistory(QAScriptNumber:=64365, QAQuestionCategory:="Frame", QAQuestionName:="Sill Depth", QAAnswerName:="6 9/16""", QAHistoryActions:=QAHistoryActions.FilteredAnswer, QAOtherInfo:="", oWindow:=winProps.oWindow)
+                    AddQAScriptHistory(ruleID:=64365, QuestionGroup:="Frame", Question:="Sill Depth", Answer:="6 9/16""", Action:=QAHistoryActions.FilteredAnswer, Value:="", context:=winProps.oWindow)
 
 
                 End If
@@ -275,7 +275,7 @@ OrElse winProps.QV47_UnitType_MullingConstructionMethodAnswer = "Box to Box - Mo
 
                 If ParadigmPlusAppConfig.CanViewQAScriptHistory Then
 
-                    AddQAScriptHistory(QAScriptNumber:=64366, QAQuestionCategory:="Frame", QAQuestionName:="Sill Depth", QAAnswerName:="7 13/16"" LP (w/ 3 1/4"" Extended Sill)", QAHistoryActions:=QAHistoryActions.FilteredAnswer, QAOtherInfo:="", oWindow:=winProps.oWindow)
+                    AddQAScriptHistory(ruleID:=64366, QuestionGroup:="Frame", Question:="Sill Depth", Answer:="7 13/16"" LP (w/ 3 1/4"" Extended Sill)", Action:=QAHistoryActions.FilteredAnswer, Value:="", context:=winProps.oWindow)
 
 
                 End If

@@ -161,9 +161,9 @@ Partial Public Class GeneratedScript_WindowQuestionFiltering
                     End If
                 End If
 
-                If Not (.Q464_Discounting_SyvalixAdditionalDiscount Is Nothing) Then
-                    .Q464_Discounting_SyvalixAdditionalDiscount.Visible = True
-                    .Q464_Discounting_SyvalixAdditionalDiscount.Locked = False
+                If Not (.Q464_Discounting_RonaAdditionalDiscount Is Nothing) Then
+                    .Q464_Discounting_RonaAdditionalDiscount.Visible = True
+                    .Q464_Discounting_RonaAdditionalDiscount.Locked = False
                     If ParadigmPlusAppConfig.CanViewQAScriptHistory Then
                         SharedLibrary.AddQAScriptHistory(84400, "Discounting", "Syvalix Additional Discount (%)", "", SharedLibrary.QAHistoryActions.Updated, "", .oWindow)
                     End If

@@ -244,6 +244,9 @@ Partial Public Class GeneratedScript_WindowQuestionFiltering
         Public CFNotSet_IsClientGroupCASTLE As Boolean
         Public CF_IsClientGroupCASTLE As Boolean
 
+        Public CFNotSet_IsClientGroupSytetec As Boolean
+        Public CF_IsClientGroupSytetec As Boolean
+
         Public CFNotSet_IsClientIDD2660 As Boolean
         Public CF_IsClientIDD2660 As Boolean
 

@@ -9,4 +9,12 @@ Partial Public Class GeneratedScript_WindowQuestionFiltering
         If Not condition Then Throw SharedLibrary.GenerateStandardPKError(message)
     End Sub
 
+    ''' <summary>
+    ''' The generated question lookups' test of a group, question or window they may not have found (the window info's
+    ''' InitQuestions): True when there is none. Declared nowhere in the first commit: written from those callers.
+    ''' </summary>
+    Private Shared Function IsNull(ByVal value As Object) As Boolean
+        Return value Is Nothing
+    End Function
+
 End Class

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonUI.UI;
 using ZALDETIA.CommonLibrary.PerformanceData;
 using WeltaRia.CommonQAManagement;
 using WeltaRia.DECGraphic.DecGraphicResources;
@@ -10,6 +9,7 @@ using System.ComponentModel;
 
 namespace WeltaRia.DECGraphic
 {
+    using PropControlResources = DorroTo.PropControl.PropControlResources;
     /// <summary>
     /// Represents an answer control to display not only the Image Control but also the selection control
     /// </summary>
@@ -225,7 +225,7 @@ namespace WeltaRia.DECGraphic
             get { return m_HasAnswers; }
         }
 
-        void answerImageControl1_FacingChanged(ZALDETIA.CommonLibrary.FacingTypes type)
+        void answerImageControl1_FacingChanged(WeltaRia.FacingTypes type)
         {
             // Setting SelectedItem to the value it already holds raises no SelectedIndexChanged.
             // In that case the handler is called directly so the image-control click is still
@@ -614,7 +614,7 @@ namespace WeltaRia.DECGraphic
                 // center-stacked set.
                 if (m_oDECConfiguration.WindowGroup.WindowSets.Count > 1 && !m_oDECConfiguration.AppConfig.AllowResizingOfStackedUnits && m_oDECConfiguration.WindowGroup.WindowSets[0] != null && !m_oDECConfiguration.WindowGroup.WindowSets[0].CustomMulling)
                 {
-                    if (m_oAnswerControlData.SelectedDimension.MeasurementKind == MeasurementTypes.Width || m_oAnswerControlData.SelectedDimension.MeasurementKind == MeasurementTypes.Undefined)
+                    if (m_oAnswerControlData.SelectedDimension.MeasurementKind == MeasurementTypes.Width || m_oAnswerControlData.SelectedDimension.MeasurementKind == MeasurementTypes.UnDefined)
                     {
                         if (!this.IsCenterStacked())
                         {
@@ -826,7 +826,7 @@ namespace WeltaRia.DECGraphic
                 // them disabled above.
                 if (m_oDECConfiguration.WindowGroup.WindowSets.Count > 1 && !WindowSet.CustomMulling)
                 {
-                    if (m_oAnswerControlData.SelectedDimension.MeasurementKind == MeasurementTypes.Width || m_oAnswerControlData.SelectedDimension.MeasurementKind == MeasurementTypes.Undefined)
+                    if (m_oAnswerControlData.SelectedDimension.MeasurementKind == MeasurementTypes.Width || m_oAnswerControlData.SelectedDimension.MeasurementKind == MeasurementTypes.UnDefined)
                     {
                         if (m_oDECConfiguration.AppConfig.AllowResizingOfStackedUnits)
                         {

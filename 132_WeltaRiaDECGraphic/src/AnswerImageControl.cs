@@ -4,9 +4,7 @@ using System.IO;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.BusinessLogic.Resources;
-using WeltaRia.DataAccess;
 using WeltaRia.UI;
-using ZALDETIA.CommonUI;
 
 namespace WeltaRia.DECGraphic
 {

@@ -34,9 +34,9 @@ namespace WeltaRia.DECGraphic
         /// </summary>
         public void SetStyles(ResourceDictionary Styles)
         {
-            Style = CommonLibrary.UIHelper.GetStyle(StyleTarget.RightReference, "MultiChoiceAnswer", Styles);
-            ImageStyle = CommonLibrary.UIHelper.GetStyle(StyleTarget.ImageControl, "MultiChoiceAnswer", Styles);
-            TextStyle = CommonLibrary.UIHelper.GetStyle(StyleTarget.TextBlock, "MultiChoiceAnswer", Styles);
+            Style = ZALDETIA.CommonLibrary.UIHelper.GetStyle(StyleTarget.RightReference, "MultiChoiceAnswer", Styles);
+            ImageStyle = ZALDETIA.CommonLibrary.UIHelper.GetStyle(StyleTarget.ImageControl, "MultiChoiceAnswer", Styles);
+            TextStyle = ZALDETIA.CommonLibrary.UIHelper.GetStyle(StyleTarget.TextBlock, "MultiChoiceAnswer", Styles);
         }
 
         /// <summary>

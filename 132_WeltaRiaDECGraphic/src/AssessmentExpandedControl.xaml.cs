@@ -11,6 +11,7 @@ using ZALDETIA.CommonLibrary.Quotation;
 
 namespace WeltaRia.DECGraphic
 {
+    using Window = System.Windows.Window;
 	/// <summary>
 	/// Interaction logic for AssessmentExpandedControl.xaml
 	/// </summary>

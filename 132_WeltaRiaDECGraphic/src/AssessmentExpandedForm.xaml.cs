@@ -4,6 +4,7 @@ using ZALDETIA.CommonLibrary.Quotation;
 
 namespace WeltaRia.DECGraphic
 {
+    using Window = System.Windows.Window;
 	/// <summary>
 	/// Interaction logic for AssessmentExpandedForm.xaml
 	/// </summary>

@@ -10,6 +10,7 @@ using ZALDETIA.CommonLibrary.Quotation;
 
 namespace WeltaRia.DECGraphic
 {
+    using Window = System.Windows.Window;
 	/// <summary>
 	/// Interaction logic for AssessmentStripControl.xaml
 	/// </summary>

@@ -29,7 +29,7 @@ using System.Windows.Interop;
 
 namespace WeltaRia.DECGraphic
 {
-    public partial class CombinedProductSelectionAndDEC : Window, IDisposable, IConfigurationDEC
+    public partial class CombinedProductSelectionAndDEC : System.Windows.Window, IDisposable, IConfigurationDEC
     {
         #region Dependency properties
 
@@ -190,7 +190,7 @@ namespace WeltaRia.DECGraphic
             if (Configuration.ParentWindowHandle != IntPtr.Zero)
             {
                 // Parenting is skipped when the handle is IntPtr.Zero.
-                CommonLibrary.UIHelper.SetWPFWindowWithParentHandle(this, Configuration.ParentWindowHandle);
+                ZALDETIA.CommonLibrary.UIHelper.SetWPFWindowWithParentHandle(this, Configuration.ParentWindowHandle);
             }
 
             // Hide the unit configurator mask.
@@ -490,8 +490,8 @@ namespace WeltaRia.DECGraphic
 
         public void SetStyles(ResourceDictionary Styles)
         {
-            Style = CommonLibrary.UIHelper.GetStyle(StyleTarget.Window, "MainWindow", Styles);
-            rectUnitConfiguratorMask.Style = CommonLibrary.UIHelper.GetStyle(StyleTarget.Rectangle, "UnitConfiguratorMask", Styles);
+            Style = ZALDETIA.CommonLibrary.UIHelper.GetStyle(StyleTarget.Window, "MainWindow", Styles);
+            rectUnitConfiguratorMask.Style = ZALDETIA.CommonLibrary.UIHelper.GetStyle(StyleTarget.Rectangle, "UnitConfiguratorMask", Styles);
         }
 
         public void ClearStyles()

@@ -18,7 +18,7 @@ namespace WeltaRia.DECGraphic
     /// <summary>
     /// Interaction logic for comparisonDisplay.xaml
     /// </summary>
-    public partial class ComparisonDisplay : Window
+    public partial class ComparisonDisplay : System.Windows.Window
     {
         /// <summary>
         /// A comparison image is loaded only when a directory is given. If the fixed file is

@@ -18,17 +18,12 @@ using System.Windows.Media;
 using System.Windows.Media.Imaging;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.Commerce;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.PerformanceData;
 using ZALDETIA.CommonLibrary.Security;
-using ZALDETIA.CommonLibrary.Threading;
 using WeltaRia.BusinessLogic;
 using WeltaRia.Data;
 using WeltaRia.UI;
-using ConfiguratorBusinessLogic;
-using DEC;
-using PartsConfigurator;
 
 namespace WeltaRia.DECGraphic
 {

@@ -8,6 +8,7 @@ using WeltaRia.BusinessLogic;
 
 namespace WeltaRia.DECGraphic
 {
+    using Node = WeltaRia.BusinessLogic.Node;
     public partial class CustomerPriceControl : UserControl
     {
         /// <summary>
@@ -18,7 +19,7 @@ namespace WeltaRia.DECGraphic
         private DecGraphicConfiguration m_oDECConfiguration;
         private ConfiguratorAppObject m_oConfigApp;
 
-        private CommonLibrary.Quotation.clsQuotation m_oQuote;
+        private ZALDETIA.CommonLibrary.Quotation.clsQuotation m_oQuote;
 
         /// <summary>
         /// Set when a running load is cancelled so that RunWorkerCompleted starts a new load
@@ -45,7 +46,7 @@ namespace WeltaRia.DECGraphic
             set { m_oConfigApp = value; }
         }
 
-        private CommonLibrary.Quotation.clsQuotation Quote
+        private ZALDETIA.CommonLibrary.Quotation.clsQuotation Quote
         {
             get { return m_oQuote; }
             set { m_oQuote = value; }
@@ -67,7 +68,7 @@ namespace WeltaRia.DECGraphic
         /// so the pricing call always receives one. Otherwise pricing runs on the result of
         /// SmartClone, not on the caller's object.
         /// </summary>
-        public void Initialize(DecGraphicConfiguration decConfiguration, ConfiguratorAppObject configApp, CommonLibrary.Quotation.clsQuotation quote, bool forCombinedProductSelectionAndDEC)
+        public void Initialize(DecGraphicConfiguration decConfiguration, ConfiguratorAppObject configApp, ZALDETIA.CommonLibrary.Quotation.clsQuotation quote, bool forCombinedProductSelectionAndDEC)
         {
             this.DECConfiguration = decConfiguration;
             this.ConfigApp = configApp;
@@ -78,7 +79,7 @@ namespace WeltaRia.DECGraphic
             }
             else
             {
-                this.Quote = new CommonLibrary.Quotation.clsQuotation();
+                this.Quote = new ZALDETIA.CommonLibrary.Quotation.clsQuotation();
             }
 
             this.ForCombinedProductSelectionAndDEC = forCombinedProductSelectionAndDEC;

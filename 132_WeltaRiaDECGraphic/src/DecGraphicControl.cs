@@ -9,11 +9,7 @@ using WeltaRia.Data;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
 using WeltaRia.BusinessLogic;
-using ZALDETIA.PropertyControl;
-using WeltaRia.DataAccess;
-using ZALDETIA.CommonLibrary.Quotation.QuoteManagement;
 using WeltaRia.DECGraphic.DecGraphicResources;
-using WeltaRia.PromotionalPricing;
 
 namespace WeltaRia.DECGraphic
 {
@@ -66,7 +62,7 @@ namespace WeltaRia.DECGraphic
             clsApplicationObject appObject,
             WeltaRia.ProgrammingPoints.AProgrammingPoints programmingPoints,
             bool noClientStockUnits,
-            CommonLibrary.PerformanceData.ConfigurationSessionPerformanceInfo configurationSessionPerformanceInfo)
+            ZALDETIA.CommonLibrary.PerformanceData.ConfigurationSessionPerformanceInfo configurationSessionPerformanceInfo)
         {
             // DataAccess and AppConfig are taken from the window group only here. Setting
             // WindowGroup later does not update them.
@@ -191,7 +187,7 @@ namespace WeltaRia.DECGraphic
         public WeltaRia.ProgrammingPoints.AProgrammingPoints ProgrammingPoints { get; set; }
         public bool NoClientStockUnits { get; set; }
 
-        public CommonLibrary.PerformanceData.ConfigurationSessionPerformanceInfo ConfigurationSessionPerformanceInfo { get; set; }
+        public ZALDETIA.CommonLibrary.PerformanceData.ConfigurationSessionPerformanceInfo ConfigurationSessionPerformanceInfo { get; set; }
 
         #endregion
     }
@@ -237,9 +233,9 @@ namespace WeltaRia.DECGraphic
             string PreferenceGroupsConfigurationXML,
             ZALDETIA.ApplicationConfiguration.clsApplicationConfiguration CenterpointAppConfig,
             AWindowGroup WindowGroup,
-            CommonLibrary.PerformanceData.ConfigurationSessionPerformanceInfo configurationSessionPerformanceInfo,
+            ZALDETIA.CommonLibrary.PerformanceData.ConfigurationSessionPerformanceInfo configurationSessionPerformanceInfo,
             IntPtr ParentWindowHandle,
-            CommonLibrary.ClientInfo oClientInfo,
+            ZALDETIA.CommonLibrary.ClientInfo oClientInfo,
             bool SpecialOrderUnit,
             TouchQuoteParameters touchQuoteParams,
             UserConfigurationChangeManager userConfigurationChanges,
@@ -275,7 +271,8 @@ namespace WeltaRia.DECGraphic
                 SpecialOrderUnit,
                 touchQuoteParams,
                 userConfigurationChanges,
-                overlayImageRepository)
+                overlayImageRepository,
+                false, null, null, false)
         {
             this.FormIcon = FormIcon;
             this.FormTitle = FormTitle;

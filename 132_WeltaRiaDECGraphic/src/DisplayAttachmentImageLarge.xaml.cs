@@ -10,7 +10,7 @@ namespace WeltaRia.DECGraphic {
     /// <summary>
     /// Interaction logic for DisplayAttachmentImageLarge.xaml
     /// </summary>
-    public partial class DisplayAttachmentImageLarge : Window {
+    public partial class DisplayAttachmentImageLarge : System.Windows.Window {
         public DisplayAttachmentImageLarge(QuoteAttachmentBase Attachment, ResourceDictionary Styles) {
 
             InitializeComponent();

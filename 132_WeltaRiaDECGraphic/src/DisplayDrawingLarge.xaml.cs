@@ -11,7 +11,7 @@ namespace WeltaRia.DECGraphic {
     /// <summary>
     /// Interaction logic for DisplayDrawingLarge.xaml
     /// </summary>
-    public partial class DisplayDrawingLarge : Window,IDisposable {
+    public partial class DisplayDrawingLarge : System.Windows.Window,IDisposable {
         /// <summary>
         /// Sizes the window by hand to the work area, not by maximizing, and pins it to the
         /// top-left corner with resizing disabled.

@@ -10,13 +10,10 @@ using System.Windows.Media.Effects;
 using System.Windows.Shapes;
 using DorroTo.RenderControl;
 using DorroTo.RenderControl.Primes;
-using DorroTo.RenderControl.Transforms;
-using DorroTo.RenderControl.VisualTreeHelper;
 using WeltaRia.BusinessLogic;
 using Point = System.Windows.Point;
 using Rect = System.Windows.Rect;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Diagnostics;
 using ZALDETIA.CommonLibrary.PerformanceData;
 using WeltaRia.UI;
 

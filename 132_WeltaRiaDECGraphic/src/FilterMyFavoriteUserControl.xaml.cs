@@ -56,9 +56,9 @@ namespace WeltaRia.DECGraphic
             if (styles != null)
             {
                 _styles = styles;
-                this.borderFavoritesFilter.Style = CommonLibrary.UIHelper.GetStyle(StyleTarget.Border, "FavoritesFilter", styles);
-                textBlockFilterPrompt.Style = CommonLibrary.UIHelper.GetStyle(StyleTarget.TextBlock, "FavoritesFilterPrompt", styles);
-                textBoxFavoritesFilter.Style = CommonLibrary.UIHelper.GetStyle(StyleTarget.TextBox, "FavoritesFilter", styles);
+                this.borderFavoritesFilter.Style = ZALDETIA.CommonLibrary.UIHelper.GetStyle(StyleTarget.Border, "FavoritesFilter", styles);
+                textBlockFilterPrompt.Style = ZALDETIA.CommonLibrary.UIHelper.GetStyle(StyleTarget.TextBlock, "FavoritesFilterPrompt", styles);
+                textBoxFavoritesFilter.Style = ZALDETIA.CommonLibrary.UIHelper.GetStyle(StyleTarget.TextBox, "FavoritesFilter", styles);
             }
         }
 

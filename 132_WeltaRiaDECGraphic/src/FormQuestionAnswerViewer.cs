@@ -1,6 +1,5 @@
 using ZALDETIA.CommonLibrary;
 using WeltaRia.BusinessLogic;
-using WeltaRia.DataAccess.All;
 using System;
 using System.Windows.Forms;
 

@@ -5,11 +5,8 @@ using TenTec.Windows.iGridLib;
 using System.Media;
 
 using ZALDETIA.CommonLibrary;
-using CustomUIFramework;
-using CustomUIFramework.Panels;
 using WeltaRia.BusinessLogic;
 using WeltaRia.Data;
-using WeltaRia.DataAccess;
 using System.Linq;
 
 namespace WeltaRia.DECGraphic

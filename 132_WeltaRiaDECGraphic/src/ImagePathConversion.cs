@@ -41,7 +41,7 @@ namespace WeltaRia.DECGraphic
                 // LCID is not 1033, and only when that file exists.
                 if (System.Windows.Forms.Application.CurrentCulture.LCID != 1033)
                 {
-                    string translatedImageFilePath = System.Windows.Forms.Application.StartupPath + CommonLibrary.TranslationHelper.GetTranslatedImagePath(filename);
+                    string translatedImageFilePath = System.Windows.Forms.Application.StartupPath + ZALDETIA.CommonLibrary.TranslationHelper.GetTranslatedImagePath(filename);
                     if (System.IO.File.Exists(translatedImageFilePath))
                     {
                         imagePath = translatedImageFilePath;

@@ -1,7 +1,7 @@
 namespace WeltaRia.DECGraphic {
     using System;
     using System.Linq.Expressions;
-    using System.Linq.Dynamic;
+    using DynamicExpression = System.Linq.Dynamic.DynamicExpression;
     
     public class LambdaParser {
 

@@ -25,7 +25,7 @@ namespace WeltaRia.DECGraphic
             this.LimitationLevel = MessageInfo.LimitationLevel;
             // Only the button style is taken from Styles, under the "LimitationMessage" key.
             // ImageStyle and TextStyle stay null unless set elsewhere.
-            this.Style = CommonLibrary.UIHelper.GetStyle(StyleTarget.RightReference, "LimitationMessage", Styles);
+            this.Style = ZALDETIA.CommonLibrary.UIHelper.GetStyle(StyleTarget.RightReference, "LimitationMessage", Styles);
         }
 
         public string MessageText

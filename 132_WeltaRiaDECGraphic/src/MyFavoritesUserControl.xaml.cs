@@ -65,7 +65,7 @@ namespace WeltaRia.DECGraphic {
                 BitmapImage previewImage = new BitmapImage();
                 // StreamSource only takes effect when set between BeginInit and EndInit.
                 previewImage.BeginInit();
-                previewImage.StreamSource = ImageHelpers.CreateImage(m_MyFavorite);
+                previewImage.StreamSource = ZALDETIA.CommonLibrary.UI.ImageHelpers.CreateImage(m_MyFavorite);
                 previewImage.EndInit();
                 this.imgPreviewImage.Source = previewImage;
             }

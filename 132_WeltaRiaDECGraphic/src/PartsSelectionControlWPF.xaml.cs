@@ -57,7 +57,7 @@ namespace WeltaRia.DECGraphic
 
         #region Events
 
-        public delegate Quotation.clsQuotation CreateQuoteDelegate(Part Part);
+        public delegate ZALDETIA.CommonLibrary.Quotation.clsQuotation CreateQuoteDelegate(Part Part);
         public event CreateQuoteDelegate CreateQuoteForCustomerPricing;
         public delegate void PartSelectedHandler();
         public event PartSelectedHandler PartSelected;
@@ -372,7 +372,7 @@ namespace WeltaRia.DECGraphic
             if (chkInstallable.Visibility == Visibility.Visible)
             {
                 // An unchecked or indeterminate (null) checkbox both map to Installable.No.
-                m_oSelectedPart.Installable = (chkInstallable.IsChecked ?? false) ? Quotation.Installable.Yes : Quotation.Installable.No;
+                m_oSelectedPart.Installable = (chkInstallable.IsChecked ?? false) ? ZALDETIA.CommonLibrary.Quotation.Installable.Yes : ZALDETIA.CommonLibrary.Quotation.Installable.No;
             }
 
             part = m_oSelectedPart;
@@ -693,14 +693,14 @@ namespace WeltaRia.DECGraphic
                     // shown.
                     if (GetAcceptedPart(out myPart, false) && CreateQuoteForCustomerPricing != null)
                     {
-                        Quotation.clsQuotation createdQuote = CreateQuoteForCustomerPricing(myPart);
+                        ZALDETIA.CommonLibrary.Quotation.clsQuotation createdQuote = CreateQuoteForCustomerPricing(myPart);
                         if (createdQuote != null && createdQuote.LineItemMasters != null && createdQuote.LineItemMasters.Count > 0 && m_oConfiguration.ProgrammingPoints != null)
                         {
                             m_oConfiguration.ProgrammingPoints.UpdateCustomerPriceForConfigurator(new UpdateCustomerPriceForConfiguratorParameters(createdQuote, m_oConfiguration.CenterpointApplicationObject));
 
                             // The customer price is read from the first line item of the first
                             // line item master of the created quote.
-                            double calculatedValue = ((Quotation.clsLineItem)createdQuote.LineItemMasters[0].LineItems[0]).CustomerPrice;
+                            double calculatedValue = ((ZALDETIA.CommonLibrary.Quotation.clsLineItem)createdQuote.LineItemMasters[0].LineItems[0]).CustomerPrice;
                             // Both bounds are inclusive. A price equal to the min or max value is
                             // shown, and anything outside that range shows the invalid-price
                             // message.
@@ -759,7 +759,7 @@ namespace WeltaRia.DECGraphic
 
             if (chkInstallable.Visibility == Visibility.Visible)
             {
-                m_oSelectedPart.Installable = (chkInstallable.IsChecked ?? false) ? Quotation.Installable.Yes : Quotation.Installable.No;
+                m_oSelectedPart.Installable = (chkInstallable.IsChecked ?? false) ? ZALDETIA.CommonLibrary.Quotation.Installable.Yes : ZALDETIA.CommonLibrary.Quotation.Installable.No;
             }
         }
 

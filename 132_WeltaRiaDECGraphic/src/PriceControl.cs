@@ -3,15 +3,11 @@ using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
 
-using WeltaRia.DECGraphicUI;
-using WeltaRia.DECGraphicBusinessLogic;
-using WeltaRia.DECGraphicDataAccess;
 using ZALDETIA.CommonLibrary.NameValue;
 using WeltaRia.BusinessLogic;
 using ZALDETIA.User;
 using ZALDETIA.CommonLibrary.ConfiguratorAndEditor;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Pricing;
 
 namespace WeltaRia.DECGraphic
 {

@@ -611,12 +611,12 @@ namespace WeltaRia.DECGraphic
             }
         }
 
-        void windowQuestionControlB1_PropertySelected(Controls.PropControl.PropChangeEventArgs e)
+        void windowQuestionControlB1_PropertySelected(DorroTo.PropControl.PropChangeEventArgs e)
         {
             ProcessSelectQuestion(e);
         }
 
-        void windowQuestionCommonControlB1_PropertySelected(Controls.PropControl.PropChangeEventArgs e)
+        void windowQuestionCommonControlB1_PropertySelected(DorroTo.PropControl.PropChangeEventArgs e)
         {
             ProcessSelectQuestion(e);
         }
@@ -625,7 +625,7 @@ namespace WeltaRia.DECGraphic
         /// Builds wrapping answer data using the group ID already stored by SetSelectedWrapping. A
         /// row with no tag clears the answer area.
         /// </summary>
-        void wrapQuestionControlB1_PropertySelected(Controls.PropControl.PropChangeEventArgs e)
+        void wrapQuestionControlB1_PropertySelected(DorroTo.PropControl.PropChangeEventArgs e)
         {
             if (SelectQuestion != null)
             {

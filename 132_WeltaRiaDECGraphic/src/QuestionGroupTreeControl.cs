@@ -8,6 +8,7 @@ using WeltaRia.CommonQAManagement;
 
 namespace WeltaRia.DECGraphic
 {
+    using PropControlResources = DorroTo.PropControl.PropControlResources;
     public class QuestionGroupTreeControl : UserControl
     {
         /// <summary>

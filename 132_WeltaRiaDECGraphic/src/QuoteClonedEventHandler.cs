@@ -2,7 +2,6 @@
 
 
 using WeltaRia.UI;
-using WeltaRia.UI.ConfiguratorPostProcess;
 
 #endregion
 

@@ -15,7 +15,7 @@ namespace WeltaRia.DECGraphic
     {
         #region Members
         // The region to be manipulated by plugin module.
-        private CustomUIFramework.Regions.IRegionWrapper m_oCustomRegion = null;
+        private ZALDETIA.CustomUIFramework.Regions.IRegionWrapper m_oCustomRegion = null;
         /// <summary>
         /// All dependencies are stored before the custom region loads, because they are copied into
         /// the tab parameters.

@@ -1,4 +1,5 @@
 using System;
+using Geometry = System.Windows.Media.Geometry;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Windows;
@@ -7,22 +8,15 @@ using System.Windows.Documents;
 using System.Windows.Media;
 using System.Xml.Linq;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Json;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.ConfiguratorAndEditor;
-using ZALDETIA.CommonLibrary.ModelingInterfaces;
 using WeltaRia.UI;
 using WeltaRia.DEC;
-using WeltaRia.Pricing.Customer;
 using WeltaRia.BusinessLogic;
 using WeltaRia.BusinessLogic.Resources;
 using WeltaRia.Data;
 using WeltaRia.DECGraphic.DecGraphicResources;
-using WeltaRia.UIInterface;
-using WeltaRia.UI.UIInterface;
-using WeltaRia.UI.Resource.Properties;
-using ZALDETIA.CommonLibrary.Paradigm;
  
 namespace WeltaRia.DECGraphic
 {

@@ -6,8 +6,6 @@ using System.Runtime.CompilerServices;
 using WeltaRia.BusinessLogic;
 using ZALDETIA.CommonLibrary.ConfiguratorAndEditor;
 using ZALDETIA.CommonLibrary;
-using WeltaRia.UIInterface;
-using WeltaRia.UI.UIInterface;
 using WeltaRia.UI;
 using WeltaRia.Data;
 using WeltaRia.DECGraphic.DecGraphicResources;

@@ -2,27 +2,22 @@ using System;
 using System.Collections;
 using System.Windows.Input;
 
+using WeltaRia.Wrap;
 using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.BusinessLogic;
-using WeltaRia.DataAccess.QandA;
 using WeltaRia.DECGraphic.DecGraphicResources;
 using WeltaRia.UI;
-using WeltaRia.FG.Desktop.APPViews;
 
 using Forms = System.Windows.Forms;
 
-using WeltaRia.Wrap;
 using ZALDETIA.CommonLibrary;
 using System.Windows.Controls;
 using System.Linq;
 using WeltaRia.Data;
 using System.Windows;
 using System.IO;
-using WeltaRia.ConfigurationPostProcess;
 using System.Windows.Threading;
-using WeltaRia.Wrap.Part;
 using System.Windows.Resources;
-using WeltaRia.Data.QandA;
 using System.Collections.Generic;
 using System.Windows.Interop;
 

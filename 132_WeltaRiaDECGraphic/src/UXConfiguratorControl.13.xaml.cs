@@ -9,17 +9,14 @@ namespace WeltaRia.DECGraphic
     using ZALDETIA.CommonLibrary;
     using WeltaRia.BusinessLogic;
     using WeltaRia.Data;
-    using BeyondInfinity;
     using WeltaRia.DEC;
     using System.Collections;
     using DorroTo.RenderControl;
     using System.Linq;
     using System.Text;
     using ZALDETIA.CommonLibrary.Quotation;
-    using WeltaRia.DECGraphic.AssessmentUI;
     using WeltaRia.DECGraphic.CustomUIEvents;
     using ZALDETIA.CustomUIFramework.Regions;
-    using WeltaRia.Model.Configurator.Litigation;
 
     /// <summary>
     /// Interaction logic for UXConfiguratorControl.xaml

@@ -179,14 +179,14 @@ namespace WeltaRia.DECGraphic
                         // are not recorded as a mull change.
                         if (Configuration.UserConfigurationChanges != null)
                         {
-                            Configuration.UserConfigurationChanges.ResumeTracking(CommonLibrary.UserConfigurationChangeWorkflows.AddMullPanel);
+                            Configuration.UserConfigurationChanges.ResumeTracking(ZALDETIA.CommonLibrary.UserConfigurationChangeWorkflows.AddMullPanel);
                             if (complexMullWorkflow)
                             {
-                                Configuration.UserConfigurationChanges.CancelTracking(CommonLibrary.UserConfigurationChangeWorkflows.ChangeMull);
+                                Configuration.UserConfigurationChanges.CancelTracking(ZALDETIA.CommonLibrary.UserConfigurationChangeWorkflows.ChangeMull);
                             }
                             else
                             {
-                                Configuration.UserConfigurationChanges.ResumeTracking(CommonLibrary.UserConfigurationChangeWorkflows.ChangeMull);
+                                Configuration.UserConfigurationChanges.ResumeTracking(ZALDETIA.CommonLibrary.UserConfigurationChangeWorkflows.ChangeMull);
                             }
                         }
                     }
@@ -554,7 +554,7 @@ namespace WeltaRia.DECGraphic
                     AddFormBusinessLogic.PerformChangeUnitStackingStart(this.WindowGroup, _selectedWindowsetIndex, ProductSelectionWindowset, firstWindowSet, oldWindowSet, ref mullForSelection,
                                                                             ref beforeStackingRulesDisplayedParameters);
                     #region DIALOG - Stacking Rules
-                    StackingRules sr = new StackingRules(ProductSelectionWindowset, mullForSelection, this.Configuration.ConfiguratorAppConfig, new WeltaRia.BusinessLogic.NumericDisplayParameters(Configuration.DisplayMeasurementType, this.NumericDisplayParameters.BackendMeasurementType, Common.CommonFunctions.GetTolerance(CommonLibrary.MeasurementTypesFractionTolerance.In16ths))
+                    StackingRules sr = new StackingRules(ProductSelectionWindowset, mullForSelection, this.Configuration.ConfiguratorAppConfig, new WeltaRia.BusinessLogic.NumericDisplayParameters(Configuration.DisplayMeasurementType, this.NumericDisplayParameters.BackendMeasurementType, Common.CommonFunctions.GetTolerance(ZALDETIA.CommonLibrary.MeasurementTypesFractionTolerance.In16ths))
                                                             , beforeStackingRulesDisplayedParameters);
                     // When the rules dialog is not shown, its DialogResult is left at its default.
                     // That default is not Cancel, so the stacking still goes ahead using the

@@ -17,7 +17,6 @@ using WeltaRia.BusinessLogic;
 using WeltaRia.Data;
 using WeltaRia.DECGraphic.DecGraphicResources;
 using System.Windows.Forms.Integration;
-using WeltaRia.BLInterface;
 using System.Windows.Markup;
 
 namespace WeltaRia.DECGraphic

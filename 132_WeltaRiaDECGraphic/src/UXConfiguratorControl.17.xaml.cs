@@ -7,12 +7,8 @@ using System.Windows.Input;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.PerformanceData;
 using WeltaRia.BusinessLogic;
-using WeltaRia.DataAccessInterface;
 using WeltaRia.DECGraphic;
 using WeltaRia.DECGraphic.DecGraphicResources;
-using WeltaRia.Error;
-using WeltaRia.UtilitiesWindow.nomenclature;
-using ZALDETIA.PartsDataAccessInterface;
 
 namespace WeltaRia.DECGraphic
 {

@@ -1,6 +1,4 @@
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.ProgrammingPoints.Administrator;
-using Interface;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -9,7 +7,6 @@ using System.Windows.Controls;
 using System.Windows.Forms.Integration;
 using System.Windows.Input;
 using System.Windows.Media;
-using WindowClassLibrary;
 using TenTec.Windows.iGridLib;
 
 namespace WeltaRia.DECGraphic

@@ -1,36 +1,20 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using ZALDETIA.Data.ObjectManagement.EventAggregatorWPF;
 using ZALDETIA.CommonLibrary;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
-using ZALDETIA.Common;
-using ZALDETIA.ErrorHandler;
 using WeltaRia.BusinessLogic;
-using WeltaRia.BusinessLogic.Product;
-using WeltaRia.BusinessLogic.Quote;
-using WeltaRia.BusinessLogic.Rules;
 using WeltaRia.Data;
-using WeltaRia.RenderControl;
 using WeltaRia.UI;
-using WeltaRia.DECElectronicReview;
-using WeltaRia.UI.Images;
-using WeltaRia.User;
 using ZALDETIA.CustomUIFramework;
 using ZALDETIA.CustomUIFramework.Regions;
 using WeltaRia.DECGraphic.CustomUI;
 using WeltaRia.DECGraphic.CustomUIEvents;
 using WeltaRia.DECGraphic.DecGraphicResources;
-using WeltaRia.CommonLib.Utility;
 using System.Reflection;
 using System.Xml.Schema;
-using WeltaRia.BusinessLogic.Interfaces.Products;
-using WeltaRia.Data.Interfaces.DataAccess;
-using WeltaRia.BusinessLogic.Impl.Products;
-using WeltaRia.Services.Data.Interfaces;
-using WeltaRia.BusinessLogic.Interfaces.QuickCodes;
 
 namespace WeltaRia.DECGraphic
 {

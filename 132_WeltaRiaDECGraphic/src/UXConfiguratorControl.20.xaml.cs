@@ -2,9 +2,6 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Controls.Primitives;
 using System.Windows.Input;
-using WeltaRia.DECGraphic.BOM;
-using WeltaRia.DECGraphic.LookupAnswerControls;
-using WeltaRia.DECGraphic.UX;
 
 namespace WeltaRia.DECGraphic
 {

@@ -9,20 +9,11 @@ using System.Windows.Controls;
 using System.Windows.Input;
 using System.Windows.Media.Animation;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.ConfiguratorInterfaces;
-using WeltaRia.ApplicationConfiguration;
 using WeltaRia.BusinessLogic;
-using WeltaRia.CriticalShared;
-using WeltaRia.ErrorHandling;
-using WeltaRia.ErrorHandling.Entities;
-using WeltaRia.Interface.Contracts;
-using WeltaRia.PartsClass;
 using WeltaRia.DECGraphic.DecGraphicResources;
-using WeltaRia.UI.WindowClassLibrary;
 using System.Windows.Documents;
 using System.Windows.Markup;
 using System.Runtime.InteropServices;
-using IDataAccess;
 namespace WeltaRia.DECGraphic
 {
     public partial class UXConfiguratorControl : UserControl, IUnitIsCompleteDisplayHost

@@ -8,18 +8,11 @@ using Paradigm = WeltaRia.UI;
 using ParaData = WeltaRia.Data;
 using System.ComponentModel;
 using WinFormsControls = System.Windows.Forms.Control;
-using RemoveControls = WeltaRia.DECGraphic.RemoveControls;
 using PP = WeltaRia.DECGraphic;
 using PC = ZALDETIA.PartsConfigurator;
-using MC = ZALDETIA.MaterialConfiguratorUI;
-using RC = ZALDETIA.RenderControl;
-using UI = ZALDETIA.UI;
-using ConflictInfoAlias = WeltaRia.BusinessLogic.ConflictInfo;
 using WeltaRia.BusinessLogic;
 using WeltaRia.UI;
-using ZALDETIA.LimitationControl.BusinessLogic;
 using System.Windows.Controls;
-using ZALDETIA.UI.UserControls;
 using TenTec.Windows.iGridLib;
 using System.Linq.Expressions;
 
@@ -488,7 +481,7 @@ namespace WeltaRia.DECGraphic
 
                                 product_tree_image_data.DisplayName = parts_node.DisplayName;
 
-                                foreach (CommonLibrary.Brands.Brand b in this.Configuration.Brands)
+                                foreach (ZALDETIA.CommonLibrary.Brands.Brand b in this.Configuration.Brands)
                                     if (b.BrandID == nSourceBrandId)
                                     {
                                         // Builds the brand's image folder by replacing "Images\\"
@@ -548,7 +541,7 @@ namespace WeltaRia.DECGraphic
                     {
                         if (this.Configuration.CenterpointApplicationObject != null)
                         {
-                            CommonLibrary.Favorites currentWindowSetFavorites = null;
+                            ZALDETIA.CommonLibrary.Favorites currentWindowSetFavorites = null;
 
                             // Favorites are loaded once and cached in m_MyFavorite. Later
                             // selections only filter the cached list for the current
@@ -766,7 +759,7 @@ namespace WeltaRia.DECGraphic
                         }
 
                         //determine what the current culture and ui culture is so it can be passed to the background thread
-                        CommonLibrary.ThreadCultureParameters oCultureParameters = new CommonLibrary.ThreadCultureParameters();
+                        ZALDETIA.CommonLibrary.ThreadCultureParameters oCultureParameters = new ZALDETIA.CommonLibrary.ThreadCultureParameters();
                         // The caller's culture and UI culture are passed to the worker so that
                         // text it formats matches the UI thread.
                         oCultureParameters.ThreadCulture = System.Threading.Thread.CurrentThread.CurrentCulture;

@@ -7,20 +7,12 @@ using System.Xml.Serialization;
 using System.Windows.Interop;
 using System.Windows.Forms.Integration;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Markup;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.CommonLibrary.DragDrop;
-using ZALDETIA.CommonLibrary.DecGraphic;
-using ZALDETIA.CommonLibrary.INIFile;
-using ZALDETIA.CommonLibrary.PartsInventory.SpecificationRecords.ModuleSpecifications;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.BusinessLogic;
 
 using DecGraphicResources = WeltaRia.DECGraphic.DecGraphicResources;
-using DecGraphicFormResources = WeltaRia.DECGraphic.DecGraphicFormResources;
-using QuestionsAndAnswersResources = WeltaRia.DECGraphic.QuestionsAndAnswersResources;
 using Data = WeltaRia.Data;
-using ProgrammingPointResources =WeltaRia.ProgrammingPoints.ProgrammingPointsResources;
 
 namespace WeltaRia.DECGraphic
 {

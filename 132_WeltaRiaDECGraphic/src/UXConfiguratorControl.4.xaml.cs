@@ -10,23 +10,10 @@ using System.Windows.Input;
 using System.Windows.Threading;
 using System.Linq.Expressions;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.AV;
-using ZALDETIA.CommonLibrary.Controls;
-using ZALDETIA.CommonLibrary.Helpers;
 using ZALDETIA.CommonLibrary.PerformanceData;
-using WeltaRia.ApplicationConfiguration;
 using WeltaRia.BusinessLogic;
-using WeltaRia.Configurator.Lib;
 using WeltaRia.Data;
-using LimitationLogic;
-using LeadLogic;
-using MindTouch.Tools;
 using TenTec.Windows.iGridLib;
-using ZALDETIA.Avs;
-using UnitBackOfficeLevel = ZALDETIA.CommonLibrary.UnitBackOfficeLevel;
-using ZALDETIA.Avs.ASBE;
-using PromptLogic;
-using WeltaRia.Data.BusinessObjectLibrary;
 
 namespace WeltaRia.DECGraphic
 {

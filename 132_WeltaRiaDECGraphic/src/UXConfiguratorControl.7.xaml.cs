@@ -1,17 +1,11 @@
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.Data;
-using ZALDETIA.CommonUI;
-using ZALDETIA.ConfiguratorBusinessLogic;
-using ZALDETIA.Data;
 using WeltaRia.BusinessLogic;
 using WeltaRia.Data;
 using WeltaRia.DECGraphic.DecGraphicResources;
 using WeltaRia.DEC;
 using WeltaRia.UI;
 using ZALDETIA.PartsConfigurator;
-using Interface.Controls;
-using RenderControl;
 using System.Collections.Generic;
 using System.Runtime.CompilerServices;
 using System.Windows;

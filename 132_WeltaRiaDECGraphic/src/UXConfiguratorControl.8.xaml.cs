@@ -2,19 +2,8 @@ using DorroTo.RenderControl;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.PerformanceData;
 using static ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic;
-using ZALDETIA.ConfiguratorReporting;
-using ZALDETIA.CommonUI;
-using ZALDETIA.PartsClassLibrary;
 using WeltaRia.Data;
 using WeltaRia.BusinessLogic;
-using WeltaRia.BusinessLogic.Enums;
-using WeltaRia.BusinessLogic.PostProcess;
-using WeltaRia.BusinessLogic.QandA;
-using ZALDETIA.User.DataAccessInterface.InterClasses;
-using CommonLibrary;
-using CustomUIFramework;
-using ParadigmPlus_ApplicationObject;
-using Windows_Forms_Controls;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -29,14 +18,8 @@ using System.Windows.Ink;
 using System.Windows.Interop;
 using System.Windows.Shapes;
 using System.Xml.Serialization;
-using WeltaRia.ErrorHandling;
-using WeltaRia.UI.Controls;
 using System.Windows.Controls.Primitives;
 using System.Windows.Threading;
-using WeltaRia.UI.Enums;
-using ZALDETIA.RenderControl;
-using ZALDETIA.UI;
-using static ZALDETIA.RenderControl.RenderControlWrapper;
 using System.Xml.Xsl;
 
 namespace WeltaRia.DECGraphic
@@ -69,17 +52,17 @@ namespace WeltaRia.DECGraphic
             // Special time tracking is recorded only once per configuration session, and only when
             // an initial method was chosen. The tentative method is cleared below either way, so
             // later calls cannot record it again.
-            if (FirstTimeForConfiguration && TentativeInitialConfigurationMethod != CommonLibrary.InitialConfigurationMethods.None)
+            if (FirstTimeForConfiguration && TentativeInitialConfigurationMethod != ZALDETIA.CommonLibrary.InitialConfigurationMethods.None)
             {
                 // we need to do some special configuration time tracking - see bug #6132
-                if (TentativeInitialConfigurationMethod == CommonLibrary.InitialConfigurationMethods.GuidedProductSelection)
+                if (TentativeInitialConfigurationMethod == ZALDETIA.CommonLibrary.InitialConfigurationMethods.GuidedProductSelection)
                 {
                     m_iSelectedGuidedProductSelectionNodeID = GetCurrentGuidedProductSelectionLeafNodeID();
                     // Zero means no leaf node was reached, so the method stays plain
                     // GuidedProductSelection rather than the per-unit variant.
                     if (m_iSelectedGuidedProductSelectionNodeID != 0)
                     {
-                        TentativeInitialConfigurationMethod = CommonLibrary.InitialConfigurationMethods.GuidedProductSelectionForThisUnit;
+                        TentativeInitialConfigurationMethod = ZALDETIA.CommonLibrary.InitialConfigurationMethods.GuidedProductSelectionForThisUnit;
                     }
                 }
 
@@ -88,7 +71,7 @@ namespace WeltaRia.DECGraphic
 
             // Always reset, even when nothing was promoted above, so a later re-entry starts from
             // None.
-            TentativeInitialConfigurationMethod = CommonLibrary.InitialConfigurationMethods.None;
+            TentativeInitialConfigurationMethod = ZALDETIA.CommonLibrary.InitialConfigurationMethods.None;
 
             if (ForNewLine)
             {

@@ -6,14 +6,10 @@ using System.Windows.Controls;
 using System.Windows.Threading;
 
 using WeltaRia.BusinessLogic;
-using WeltaRia.BusinessLogic.SubconfiguratorDRODesigner;
 using WeltaRia.Data;
 using ZALDETIA.CommonLibrary;
 using System.ComponentModel;
 using ZALDETIA.CommonLibrary.Quotation;
-using WeltaRia.BusinessLogic.SubconfiguratorDRODesigner.Display;
-using ZALDETIA.CommonUI.UIUtilities;
-using WeltaRia.BusinessLogic.SubconfiguratorDRODesigner.Settings;
 using WeltaRia.UI;
 using System.Windows;
 

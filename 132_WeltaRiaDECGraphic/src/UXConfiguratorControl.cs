@@ -13,27 +13,12 @@ using System.Windows.Documents;
 using System.Windows.Media;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.Mode;
-using ZALDETIA.CommonLibrary.Mode.Login;
-using ZALDETIA.CommonLibrary.Parsing;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.ReportRepeatingRow;
-using ZALDETIA.CommonLibrary.Updates;
-using ZALDETIA.ErrorHandler;
 using ZALDETIA.GeneralUI;
-using ZALDETIA.PartsClassLibrary;
 using ZALDETIA.PartsConfigurator;
-using ZALDETIA.PartsExtended;
 using WeltaRia.BusinessLogic;
-using WeltaRia.BusinessLogicWindows;
-using WeltaRia.BusinessLogicWindows.How_To;
 using WeltaRia.Data;
-using WeltaRia.DataAccess.Filters;
 using WeltaRia.DECGraphic.DecGraphicResources;
-using WeltaRia.DECGraphic.Selection;
-using WeltaRia.GeneralUI;
-using WeltaRia.LimitationControl;
-using WeltaRia.PropControl;
 
 namespace WeltaRia.DECGraphic
 {
@@ -85,7 +70,7 @@ namespace WeltaRia.DECGraphic
 
             assessmentStrip.MinimizeChanged += new EventHandler(assessmentStrip_MinimizeChanged);
 
-            bool bIsTouchEnabledMachine = CommonLibrary.UIHelper.IsTouchEnabledMachine();
+            bool bIsTouchEnabledMachine = ZALDETIA.CommonLibrary.UIHelper.IsTouchEnabledMachine();
             splLeftRight.DisplayDivit = bIsTouchEnabledMachine;
             splDrawingAnswers.DisplayDivit = bIsTouchEnabledMachine;
             splAnswersTabs.DisplayDivit = bIsTouchEnabledMachine;

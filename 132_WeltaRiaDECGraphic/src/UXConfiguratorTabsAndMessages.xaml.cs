@@ -7,16 +7,11 @@ using System.Windows.Interop;
 using System.Collections.Generic;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.CommonLibrary.INIFile;
-using ZALDETIA.CommonLibrary.PartsInventory.SpecificationRecords.ModuleSpecifications;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.BusinessLogic;
 
 using DecGraphicResources = WeltaRia.DECGraphic.DecGraphicResources;
-using DecGraphicFormResources = WeltaRia.DECGraphic.DecGraphicFormResources;
-using QuestionsAndAnswersResources = WeltaRia.DECGraphic.QuestionsAndAnswersResources;
 using Data = WeltaRia.Data;
-using ProgrammingPointResources = WeltaRia.ProgrammingPoints.ProgrammingPointsResources;
 
 namespace WeltaRia.DECGraphic
 {

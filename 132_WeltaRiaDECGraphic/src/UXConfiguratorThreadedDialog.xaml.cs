@@ -14,7 +14,7 @@ namespace WeltaRia.DECGraphic
     /// <summary>
     /// Interaction logic for UXConfiguratorThreadedDialog.xaml
     /// </summary>
-    public partial class UXConfiguratorThreadedDialog : Window
+    public partial class UXConfiguratorThreadedDialog : System.Windows.Window
     {
         /// <summary>
         /// Win32 style index and system-menu bit. Clearing WS_SYSMENU removes the title-bar close

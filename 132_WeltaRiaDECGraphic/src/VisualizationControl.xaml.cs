@@ -330,7 +330,7 @@ namespace WeltaRia.DECGraphic
             else
             {
                 // Create an image with an X to let user know that the image file was not found.
-                Bitmap bitmap = UIResourcesAccess.XPMissingImage();
+                Bitmap bitmap = Properties.Resources.XPMissingImage;
                 // The System.Drawing bitmap is encoded to PNG in memory, because a WPF BitmapImage
                 // cannot take a GDI Bitmap directly.
                 MemoryStream memoryStream = new MemoryStream();

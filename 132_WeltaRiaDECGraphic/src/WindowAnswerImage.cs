@@ -2,7 +2,6 @@ using System;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Media;
-using WeltaRia.AppConfiguration;
 using WeltaRia.UI;
 
 namespace WeltaRia.DECGraphic

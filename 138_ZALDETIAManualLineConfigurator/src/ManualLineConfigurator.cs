@@ -539,7 +539,7 @@ namespace ZALDETIA.ManualLineConfigurator
             {
                 // since this configurator can run in another app domain we can no longer serialize icons through app domains.
                 // we had to remove this functionality.
-                throw new Exception("AppIcon property should no longer be used.  Use AppIconImage instead.  This property is not compatiable with appDomains");
+                throw new System.Exception("AppIcon property should no longer be used.  Use AppIconImage instead.  This property is not compatiable with appDomains");
             }
         }
 
@@ -1931,7 +1931,7 @@ namespace ZALDETIA.ManualLineConfigurator
                     UnsafeNativeMethods.EnumThreadWindows(SafeNativeMethods.GetCurrentThreadId(), new NativeMethods.EnumThreadWindowsCallback(Callback), NativeMethods.NullHandleRef);
                 }
                 // Windows' calls are missing under Mono: there are no native windows of the thread to go through.
-                catch (Exception ex) when (ex is DllNotFoundException || ex is EntryPointNotFoundException)
+                catch (System.Exception ex) when (ex is DllNotFoundException || ex is EntryPointNotFoundException)
                 {
                 }
             }

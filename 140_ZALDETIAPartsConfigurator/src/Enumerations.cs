@@ -19,7 +19,9 @@ namespace ZALDETIA.PartsConfigurator
         Custom,
         Stocked = Stock,
         // Named by 128 (the extended search).
-        StockParts = Stock, PartsDatabase = NonStock
+        StockParts = Stock, PartsDatabase = NonStock,
+        // Members the configurator's screens name (appended).
+        ProgrammingPointPart = 3
     }
 
     /// <summary>
@@ -71,7 +73,10 @@ namespace ZALDETIA.PartsConfigurator
         /// </summary>
         Calculated,
         // Named by 128 (the parts tree form).
-        Normal = Formula, Precise = Calculated
+        Normal = Formula, Precise = Calculated,
+        // Members the configurator's screens name (appended).
+        AppliedFromCutLength = 3,
+        SeparateFromCutLength = 4
     }
 
     /// <summary>
@@ -140,6 +145,8 @@ namespace ZALDETIA.PartsConfigurator
         ActionCenter,
         ElectricalComponent = ActionCenter,
         // Named by 128 (the parts tree form).
-        InventorySelectionTool = 3, ProductCatalog = 4
+        InventorySelectionTool = 3, ProductCatalog = 4,
+        // Members the configurator's screens name (appended).
+        UseAdditionalCharges = 5
     }
 }

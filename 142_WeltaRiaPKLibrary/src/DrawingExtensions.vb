@@ -102,6 +102,22 @@ Public Module DrawingExtensions
     End Function
 
     ''' <summary>
+    ''' Whether the component lies on a cope joint, where a panel meets a rail: a straight line running level.
+    ''' </summary>
+    <Extension()>
+    Public Function IsCj(ByVal comp As IComponent) As Boolean
+        Return comp.ComponentType = ComponentTypes.Line AndAlso Math.Abs(comp.StartPoint.Y - comp.EndPoint.Y) < 0.001
+    End Function
+
+    ''' <summary>
+    ''' The centre of the component, between its start and end points.
+    ''' </summary>
+    <Extension()>
+    Public Function Centroid(ByVal comp As IComponent) As PointD
+        Return comp.MidPoint
+    End Function
+
+    ''' <summary>
     ''' Copies the prime information from the given unit in to the drawing section provided.
     ''' </summary>
     ''' <param name="drawSection">Drawing section to copy the primes in to.</param>

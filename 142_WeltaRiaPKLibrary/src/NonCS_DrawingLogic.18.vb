@@ -6,7 +6,7 @@ Imports WeltaRia.DrawingText
 Imports WeltaRia.PKLibrary.DrawingLogicHelpers
 Imports WeltaRia.PKLibrary.DimensionHelper
 Imports WeltaRia.PKLibrary.Multipanel20
-Imports WeltaRia.PKLibrary.Multipanel20.MultiPanelHelpers
+Imports WeltaRia.PKLibrary.MultiPanelHelpers
 Imports WeltaRia.EntryDoor
 
 
@@ -61,7 +61,7 @@ Partial Public Class NonCS_DrawingLogic
                     ' VB "/" gives a floating-point result, so the fraction is not truncated.
                     ' For example, a Frame Width of 90 with unit 1 of 3 gives 90 * (1 / 3) =
                     ' 30. A missing Frame Width gives 0.
-                    DrawingInfo.Parameters.Add("Additional Detail 1 Left Side Offset", DrawingInfo.Parameters.GetFloatValue("Frame Width", 0) * (DrawingInfo.CurrentUnitProcessing / DrawingInfo.UnitWide))
+                    DrawingInfo.Parameters.Add("Additional Detail 1 Left Side Offset", CSng(DrawingInfo.Parameters.GetFloatValue("Frame Width", 0) * (DrawingInfo.CurrentUnitProcessing / DrawingInfo.UnitWide)))
                     DrawingInfo.Parameters.Add("Additional Detail 1 Right Side Offset", 0.0F)
                 End If
 

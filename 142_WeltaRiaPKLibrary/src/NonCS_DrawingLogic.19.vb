@@ -423,7 +423,7 @@ Partial Public Class NonCS_DrawingLogic
         Dim conversionFactor As Single = 1
         ' Defaults are in inches, and metric users get millimetres. For example, a frame depth of
         ' 4.5 becomes 114.3.
-        If DataAccess.UserMeasurementType = ManufacturerMeasurementTypes.Metric Then
+        If DataAccess.UserMeasurementType = CommonLibrary.ManufacturerMeasurementTypes.Metric Then
             conversionFactor = 25.4F
         End If
 

@@ -98,15 +98,15 @@ Partial Public Class NonCS_DrawingLogic
                         mp.Normals.Add(New Vector3D(0, 0, 1))
                     Next
 
-                    mp.TextureCoordinates = New List(Of Point)(5)
+                    mp.TextureCoordinates = New List(Of System.Windows.Point)(5)
                     ' V is measured down from the peak, so the peak is V = 0. Each texture unit
                     ' covers ddMullTextureHeight drawing units. For example, a peak 30 above
                     ' StartY with a texture height of 15 gives V = 2.
-                    mp.TextureCoordinates.Add(New Point(0.0F, (pyramidY - currentMull.StartY) / ddMullTextureHeight))
-                    mp.TextureCoordinates.Add(New Point((baseX - currentMull.StartX) / ddMullTextureWidth, (pyramidY - currentMull.StartY) / ddMullTextureHeight))
-                    mp.TextureCoordinates.Add(New Point((baseX - currentMull.StartX) / ddMullTextureWidth, (pyramidY - pointTopShape.RightHeight) / ddMullTextureHeight))
-                    mp.TextureCoordinates.Add(New Point((pyramidX - currentMull.StartX) / ddMullTextureWidth, 0.0F))
-                    mp.TextureCoordinates.Add(New Point(0.0F, (pyramidY - pointTopShape.LeftHeight) / ddMullTextureHeight))
+                    mp.TextureCoordinates.Add(New System.Windows.Point(0.0F, (pyramidY - currentMull.StartY) / ddMullTextureHeight))
+                    mp.TextureCoordinates.Add(New System.Windows.Point((baseX - currentMull.StartX) / ddMullTextureWidth, (pyramidY - currentMull.StartY) / ddMullTextureHeight))
+                    mp.TextureCoordinates.Add(New System.Windows.Point((baseX - currentMull.StartX) / ddMullTextureWidth, (pyramidY - pointTopShape.RightHeight) / ddMullTextureHeight))
+                    mp.TextureCoordinates.Add(New System.Windows.Point((pyramidX - currentMull.StartX) / ddMullTextureWidth, 0.0F))
+                    mp.TextureCoordinates.Add(New System.Windows.Point(0.0F, (pyramidY - pointTopShape.LeftHeight) / ddMullTextureHeight))
                     mp.BrushImageFilename = textureFilename
                     mp.ImageRelativePath = DataAccess.ConfiguratorImagesRelativePath
                     pcMull.AddPrime(mp)
@@ -147,12 +147,12 @@ Partial Public Class NonCS_DrawingLogic
                         mr.Normals.Add(New Vector3D(0, 0, 1))
                     Next
 
-                    mr.TextureCoordinates = New List(Of Point)(5)
-                    mr.TextureCoordinates.Add(New Point(0.0F, (maxY - currentMull.StartY) / ddMullTextureHeight))
-                    mr.TextureCoordinates.Add(New Point((baseX - currentMull.StartX) / ddMullTextureWidth, (maxY - currentMull.StartY) / ddMullTextureHeight))
-                    mr.TextureCoordinates.Add(New Point((baseX - currentMull.StartX) / ddMullTextureWidth, (maxY - y2) / ddMullTextureHeight))
-                    mr.TextureCoordinates.Add(New Point((x3 - currentMull.StartX) / ddMullTextureWidth, (maxY - y3) / ddMullTextureHeight))
-                    mr.TextureCoordinates.Add(New Point(0.0F, (maxY - y0) / ddMullTextureHeight))
+                    mr.TextureCoordinates = New List(Of System.Windows.Point)(5)
+                    mr.TextureCoordinates.Add(New System.Windows.Point(0.0F, (maxY - currentMull.StartY) / ddMullTextureHeight))
+                    mr.TextureCoordinates.Add(New System.Windows.Point((baseX - currentMull.StartX) / ddMullTextureWidth, (maxY - currentMull.StartY) / ddMullTextureHeight))
+                    mr.TextureCoordinates.Add(New System.Windows.Point((baseX - currentMull.StartX) / ddMullTextureWidth, (maxY - y2) / ddMullTextureHeight))
+                    mr.TextureCoordinates.Add(New System.Windows.Point((x3 - currentMull.StartX) / ddMullTextureWidth, (maxY - y3) / ddMullTextureHeight))
+                    mr.TextureCoordinates.Add(New System.Windows.Point(0.0F, (maxY - y0) / ddMullTextureHeight))
                     mr.BrushImageFilename = textureFilename
                     mr.ImageRelativePath = DataAccess.ConfiguratorImagesRelativePath
                     pcMull.AddPrime(mr)
@@ -187,16 +187,16 @@ Partial Public Class NonCS_DrawingLogic
                         ms.Normals.Add(New Vector3D(0, 0, 1))
                     Next
 
-                    ms.TextureCoordinates = New List(Of Point)(4)
-                    ms.TextureCoordinates.Add(New Point(0.0F, slopeShape.TallSide / ddMullTextureHeight))
-                    ms.TextureCoordinates.Add(New Point(currentMull.Width / ddMullTextureWidth, slopeShape.TallSide / ddMullTextureHeight))
+                    ms.TextureCoordinates = New List(Of System.Windows.Point)(4)
+                    ms.TextureCoordinates.Add(New System.Windows.Point(0.0F, slopeShape.TallSide / ddMullTextureHeight))
+                    ms.TextureCoordinates.Add(New System.Windows.Point(currentMull.Width / ddMullTextureWidth, slopeShape.TallSide / ddMullTextureHeight))
 
                     If slopeShape.Facing = FacingTypes.IN Then
-                        ms.TextureCoordinates.Add(New Point(currentMull.Width / ddMullTextureWidth, 0.0F))
-                        ms.TextureCoordinates.Add(New Point(0.0F, (slopeShape.TallSide - slopeShape.ShortSide) / ddMullTextureHeight))
+                        ms.TextureCoordinates.Add(New System.Windows.Point(currentMull.Width / ddMullTextureWidth, 0.0F))
+                        ms.TextureCoordinates.Add(New System.Windows.Point(0.0F, (slopeShape.TallSide - slopeShape.ShortSide) / ddMullTextureHeight))
                     Else 'facing = OUT
-                        ms.TextureCoordinates.Add(New Point(currentMull.Width / ddMullTextureWidth, (slopeShape.TallSide - slopeShape.ShortSide) / ddMullTextureHeight))
-                        ms.TextureCoordinates.Add(New Point(0.0F, 0.0F))
+                        ms.TextureCoordinates.Add(New System.Windows.Point(currentMull.Width / ddMullTextureWidth, (slopeShape.TallSide - slopeShape.ShortSide) / ddMullTextureHeight))
+                        ms.TextureCoordinates.Add(New System.Windows.Point(0.0F, 0.0F))
                     End If
 
                     ms.BrushImageFilename = textureFilename
@@ -223,21 +223,21 @@ Partial Public Class NonCS_DrawingLogic
                         mp.Normals.Add(New Vector3D(0, 0, 1))
                     Next
 
-                    mp.TextureCoordinates = New List(Of Point)(4)
+                    mp.TextureCoordinates = New List(Of System.Windows.Point)(4)
                     If currentMull.Height > currentMull.Width Then
-                        mp.TextureCoordinates.Add(New Point(0.0F, currentMull.Height / ddMullTextureHeight))
-                        mp.TextureCoordinates.Add(New Point(currentMull.Width / ddMullTextureWidth, currentMull.Height / ddMullTextureHeight))
-                        mp.TextureCoordinates.Add(New Point(currentMull.Width / ddMullTextureWidth, 0.0F))
-                        mp.TextureCoordinates.Add(New Point(0.0F, 0.0F))
+                        mp.TextureCoordinates.Add(New System.Windows.Point(0.0F, currentMull.Height / ddMullTextureHeight))
+                        mp.TextureCoordinates.Add(New System.Windows.Point(currentMull.Width / ddMullTextureWidth, currentMull.Height / ddMullTextureHeight))
+                        mp.TextureCoordinates.Add(New System.Windows.Point(currentMull.Width / ddMullTextureWidth, 0.0F))
+                        mp.TextureCoordinates.Add(New System.Windows.Point(0.0F, 0.0F))
                     Else
                         ' A mull that is not taller than wide, including a square one, takes this
                         ' branch. Here the two spans swap. For example, width 40 and height 4 with
                         ' a 10 x 10 texture gives U from 0 to 0.4 across the width and V from 0 to
                         ' 4 up the height.
-                        mp.TextureCoordinates.Add(New Point(0.0F, currentMull.Width / ddMullTextureHeight))
-                        mp.TextureCoordinates.Add(New Point(currentMull.Height / ddMullTextureWidth, currentMull.Width / ddMullTextureHeight))
-                        mp.TextureCoordinates.Add(New Point(currentMull.Height / ddMullTextureWidth, 0.0F))
-                        mp.TextureCoordinates.Add(New Point(0.0F, 0.0F))
+                        mp.TextureCoordinates.Add(New System.Windows.Point(0.0F, currentMull.Width / ddMullTextureHeight))
+                        mp.TextureCoordinates.Add(New System.Windows.Point(currentMull.Height / ddMullTextureWidth, currentMull.Width / ddMullTextureHeight))
+                        mp.TextureCoordinates.Add(New System.Windows.Point(currentMull.Height / ddMullTextureWidth, 0.0F))
+                        mp.TextureCoordinates.Add(New System.Windows.Point(0.0F, 0.0F))
                     End If
 
                     mp.BrushImageFilename = textureFilename

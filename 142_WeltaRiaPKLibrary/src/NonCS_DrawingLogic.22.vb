@@ -375,7 +375,7 @@ Partial Public Class NonCS_DrawingLogic
         Dim nReturnValue As Single = 0
         ' Convert.ToSingle gives 0 when the call returns Nothing, and throws when the result
         ' is not numeric.
-        nReturnValue = System.Convert.ToSingle(RunPKLibraryClassFunction(215, "WindowDimensionLogic", FUNCTIONNAME, Params))
+        nReturnValue = System.Convert.ToSingle(LibraryObject.RunPKLibraryClassFunction(215, "WindowDimensionLogic", FUNCTIONNAME, Params))
         Return nReturnValue
     End Function
 
@@ -412,7 +412,7 @@ Partial Public Class NonCS_DrawingLogic
     End Function
 
 
-    Protected Overridable Function GetDimensionDrawingSettings(ByVal SourceWrap As WeltaRia.MIREVELWrapping, ByVal SectionToDraw As WeltaRia.DrawingSection) As DimensionDrawingSettings
+    Protected Overridable Function GetDimensionDrawingSettings(ByVal SourceWrap As WeltaRia.MIREVELWrapping, Optional ByVal SectionToDraw As WeltaRia.DrawingSection = Nothing) As DimensionDrawingSettings
         Dim oReturnValue As New DimensionDrawingSettings
         'turn off individual and overall widths for bay/bows
         If SourceWrap.WindowSets.Count > 0 AndAlso UseNewBayBowDimensionLineLogic(SourceWrap.WindowSets(0).ProductConfiguration) Then

@@ -11,7 +11,7 @@ Imports ZALDETIA.COMMTUtilities
 Imports PKLib = WeltaRia.PKLibrary
 Imports DorroTo.RenderControl.Primes
 Imports DorroTo.RenderControl
-Imports MathHelpers = WeltaRia.SharedLibrary.MathHelpers
+Imports MathHelpers = WeltaRia.PKLibrary.SharedLibrary.MathHelpers
 Imports ZALDETIA.MFCUtilities
 Imports WeltaRia
 
@@ -385,7 +385,7 @@ Partial Public Class NonCS_DrawingLogic
             For Each item As ADrawItems In componentItems
                 ' Every extra item must be a DrawLine, or DirectCast throws. They are recoloured
                 ' black.
-                DirectCast(item, DrawLine).LineColor = Colors.Black
+                DirectCast(item, DrawLine).LineColor = System.Drawing.Color.Black
                 hiddenLayer.AddPrime(item)
             Next
         End If

@@ -302,7 +302,7 @@ Partial Public Class NonCS_DrawingLogic
         For Each oInfo As DimensionDetailSectionInfo In unitInfo.Where(Function(di) di.IsHiddenUnderneathParent = False)
             If oInfo.Unit Is Nothing = False AndAlso oInfo.Unit.oPC.oLayers.Count > 0 Then
                 ' Primes are copied only when the unit has layers to copy.
-                oInfo.Unit.CopyPrimesFromUnit(drawSection, True, True)
+                drawSection.CopyPrimesFromUnit(oInfo.Unit, True, True)
             End If
             Dim settings = GetDimensionDrawingSettings(oInfo.Unit.ParentWrapping, drawSection)
             If Not settings.DimensionDetails.Draw Then Return

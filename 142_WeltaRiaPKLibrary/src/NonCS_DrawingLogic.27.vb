@@ -14,7 +14,7 @@ Partial Public Class NonCS_DrawingLogic
                                             ) As PointD
         ' Returns the lowest or highest point on the requested side, or PointD.Empty when no
         ' component yields one.
-        Dim pointToReturn As ZALDETIA.CommonLibrary.PointD = PointD.Empty
+        Dim pointToReturn As PointD = PointD.Empty
         Dim pointList As New List(Of PointD)
         For Each lc As IComponent In lineComponents
             Dim lcpoints As PointD() = { _

@@ -524,7 +524,7 @@ Partial Public Class NonCS_DrawingLogic
         Dim allWindows = GetDimensionDetailInfo(sourceWindow.GetWindowGroup().GetAllWindows())
         ' Bay entries are removed after numbering, so the remaining section numbers can skip
         ' values.
-        Return allWindows.Where(Function(s) s.Window.ProductType <> PKTypes.Products.Bay).ToList()
+        Return allWindows.Where(Function(s) s.Unit.ProductType <> ProductTypes.Bay).ToList()
     End Function
 
     Protected Overridable Function GetDimensionDetailInfo(ByVal windowGroupWindows As WeltaRia.WindowList) As IList(Of DimensionDetailSectionInfo)
@@ -549,10 +549,10 @@ Partial Public Class NonCS_DrawingLogic
         ' 1-based names, for example three give 200 to 202 as Slab 1 to Slab 3. No slabs gives an
         ' empty list.
         If windowsWithSlabSize.Count = 1 Then
-            dimensionDetailInfo.Add(New DimensionDetailSectionInfo(windowsWithSlabSize(0), 200, GetStandardPKMessageTranslation(201, "Slab Size")))
+            dimensionDetailInfo.Add(New DimensionDetailSectionInfo(windowsWithSlabSize(0), 200, DataAccess.GetStandardPKMessageTranslation(201, "Slab Size")))
         Else
             For windowIndex = 0 To windowsWithSlabSize.Count - 1
-                dimensionDetailInfo.Add(New DimensionDetailSectionInfo(windowsWithSlabSize(windowIndex), 200 + windowIndex, String.Format(GetStandardPKMessageTranslation(202, "Slab {0} Size"), windowIndex + 1)))
+                dimensionDetailInfo.Add(New DimensionDetailSectionInfo(windowsWithSlabSize(windowIndex), 200 + windowIndex, String.Format(DataAccess.GetStandardPKMessageTranslation(202, "Slab {0} Size"), windowIndex + 1)))
             Next
         End If
 

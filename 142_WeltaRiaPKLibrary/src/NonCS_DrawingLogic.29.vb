@@ -20,17 +20,17 @@ Partial Public Class NonCS_DrawingLogic
                 Dim TELDATORModel As AEDMLElement = DirectCast(SourceDrawing.TELDATORModel, AEDMLElement)
                 ' Primes are cleared before Recalculate and re-adding layers, so repeated calls do
                 ' not stack old layers.
-                SourceWindow.PC(SourceDrawing).ClearPrimes()
+                SourceWindow.GetPC(SourceDrawing).ClearPrimes()
                 TELDATORModel.Recalculate()
                 For Each Layer As Object In TELDATORModel.DrawMeLayers()
-                    SourceWindow.PC(SourceDrawing).AddLayer(Layer)
+                    SourceWindow.GetPC(SourceDrawing).AddLayer(Layer)
                 Next
             End If
             ' When a drawing has both a model and an image, the image clears and replaces the
             ' model layers.
             If SourceDrawing.Image IsNot Nothing Then
-                SourceWindow.PC(SourceDrawing).ClearPrimes()
-                SourceWindow.PC(SourceDrawing).AddLayer(SourceDrawing.Image)
+                SourceWindow.GetPC(SourceDrawing).ClearPrimes()
+                SourceWindow.GetPC(SourceDrawing).AddLayer(SourceDrawing.Image)
             End If
         End If
     End Sub
@@ -394,7 +394,7 @@ Partial Public Class NonCS_DrawingLogic
         ' Layers come from every mulled window group's common in the same window group, not only
         ' sourceCommon. The result is then filtered by name.
         For Each common As MIREVELCommon In GetAllMWGCommons(sourceCommon)
-            For Each layerCon As LayerContainer In common.PC.Layers
+            For Each layerCon As LayerContainer In common.oPC.oLayers
                 retVal.Add(layerCon)
             Next
         Next

@@ -631,7 +631,7 @@ SkipCode2:
                     ' A bar touching at both ends is measured only when a cut angle exceeds one
                     ' degree (PI / 180, about 0.01745 radians). Bars that do not touch at both
                     ' ends are always measured.
-                    If (Math.Abs(GrilleSettings.OriginalGrilleBOM(ctr).BarCutAngle.StartAngle) > (Math.PI / 180)) Or (Math.Abs(GrilleSettings.OriginalGrilleBOM(ctr).BarCutAngle.EndAngle) > (Math.PI / 180)) Then calculatedimension = True
+                    If (Math.Abs(GrilleSettings.OriginalGrilleBOM(ctr).BarCutAngle(0)) > (Math.PI / 180)) Or (Math.Abs(GrilleSettings.OriginalGrilleBOM(ctr).BarCutAngle(1)) > (Math.PI / 180)) Then calculatedimension = True
                 Else : calculatedimension = True
                 End If
 

@@ -657,8 +657,8 @@ Partial Public Class NonCS_DrawingLogic
                 ' LineCoordindate is not compared. Two dimensions with the same ends and text
                 ' on different lines therefore count as equal, and a de-duplicating pass keeps
                 ' only one of them.
-                Return x.StartCoordinate.EqualWithinTolerance(y.StartCoordinate, fTol) _
-                    AndAlso x.EndCoordinate.EqualWithinTolerance(y.EndCoordinate, fTol) _
+                Return EqualWithinTolerance(x.StartCoordinate, y.StartCoordinate, fTol) _
+                    AndAlso EqualWithinTolerance(x.EndCoordinate, y.EndCoordinate, fTol) _
                     AndAlso x.DisplayText = y.DisplayText
             End Function
 
@@ -717,6 +717,9 @@ Partial Public Class NonCS_DrawingLogic
                 m_unit = value
             End Set
         End Property
+
+        ''' <summary>Whether the Unit lies hidden underneath its parent, and so gets no detail dimensions.</summary>
+        Public Property IsHiddenUnderneathParent As Boolean
     End Class
 
     ''' <summary>Create a layer holding a dimension line for a grille.</summary>
@@ -841,10 +844,8 @@ Partial Public Class NonCS_DrawingLogic
                 End If
             Next
 
-            ' Point is a structure, so Nothing here is Point.Empty (0,0). The filter above
-            ' keeps (0,0) from ever being chosen, so this test only means that no candidate
-            ' was found in this pass.
-            If closestPoint <> Nothing Then
+            ' Nothing here means that no candidate was found in this pass.
+            If closestPoint IsNot Nothing Then
                 ReDim Preserve sortedPoints(UBound(sortedPoints) + 1)
                 sortedPoints(UBound(sortedPoints)) = closestPoint
                 Select Case Orient

@@ -342,7 +342,7 @@ Partial Public Class NonCS_DrawingLogic
 
             'Set the brush image and image path
             sashMesh.BrushImageFilename = sashTextureName
-            sashMesh.ImageRelativePath = ConfiguratorImagesRelativePath
+            sashMesh.ImageRelativePath = DataAccess.ConfiguratorImagesRelativePath
 
             'Add the primes to the layer
             curLayer.AddPrime(sashMesh)
@@ -482,7 +482,7 @@ Partial Public Class NonCS_DrawingLogic
 
             'Set the brush image and image path
             frameMesh.BrushImageFilename = texture3DName
-            frameMesh.ImageRelativePath = ConfiguratorImagesRelativePath
+            frameMesh.ImageRelativePath = DataAccess.ConfiguratorImagesRelativePath
 
             'Add the primes to the layer
             curLayer.AddPrime(frameMesh)

@@ -30,8 +30,8 @@ Partial Public Class NonCS_DrawingLogic
         MullTypes.Add(StandardWindowLocations.Left)
         ' Arc, Top and Left go to GetWidthByLocation here, and Center on the next line. The two
         ' widths are used only to centre the Center parts.
-        Dim bottompartwidth As Single = GetWidthByLocation(windowset, MullTypes)
-        Dim toppartwidth As Single = GetWidthByLocation(windowset, notMullTypes)
+        Dim bottompartwidth As Single = BayBowGWHelpers.GetWidthByLocation(windowset, MullTypes)
+        Dim toppartwidth As Single = BayBowGWHelpers.GetWidthByLocation(windowset, notMullTypes)
 
         rect = False
         bottom = False

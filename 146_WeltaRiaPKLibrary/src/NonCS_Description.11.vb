@@ -63,7 +63,7 @@ Partial Public Class NonCS_Description
     End Function
 
     ''' <summary>
-    ''' This overload compares the item's Value, not its ValueID, and searches only the section
+    ''' This overload compares the item's ValueDisplay, not its ValueID, and searches only the section
     ''' "LookupSection - ItemName".
     ''' </summary>
     Private Function GetItemsByLookupValue(ByVal SourceDescription As Description, ByVal LookupSection As String, ByVal LookupItem As String) As List(Of DescriptionItem)
@@ -75,14 +75,14 @@ Partial Public Class NonCS_Description
             ItemName = Values(0)
             ItemValue = Values(1)
         ElseIf Values.Length = 1 Then
-            ' With no ":value" part, ItemValue stays empty, so only items whose Value is empty
+            ' With no ":value" part, ItemValue stays empty, so only items whose ValueDisplay is empty
             ' match.
             ItemName = Values(0)
         End If
         If ItemName <> String.Empty Then
             Dim Section As DescriptionSection = SourceDescription.Sections.GetSectionByName(LookupSection & " - " & ItemName)
             If Section IsNot Nothing Then
-                For Each Item As DescriptionItem In (From fItem As DescriptionItem In Section.Segments.GetItemsByName(ItemName) Where fItem.Value = ItemValue Select fItem)
+                For Each Item As DescriptionItem In (From fItem As DescriptionItem In Section.Segments.GetItemsByName(ItemName) Where fItem.ValueDisplay = ItemValue Select fItem)
                     Items.Add(Item)
                 Next
             End If

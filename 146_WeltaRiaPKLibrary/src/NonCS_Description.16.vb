@@ -249,8 +249,8 @@ Partial Public Class NonCS_Description
                 ' set. Fraction output always uses the tolerance.
                 If bUseDecimal Then
                     If bIsRounded Then
-                        mEndW = SharedLibrary.MathHelpers.Round(mEndW, tolerance)
-                        mStartW = SharedLibrary.MathHelpers.Round(mStartW, tolerance)
+                        mEndW = SharedLibrary.MathHelpers.Round(mEndW, tolerance, GeneralMath.RoundDirection.Nearest)
+                        mStartW = SharedLibrary.MathHelpers.Round(mStartW, tolerance, GeneralMath.RoundDirection.Nearest)
                     End If
                     ' Width comes first, so a unit 36 wide and 48 high reads "36 x 48" with
                     ' the default separator.
@@ -486,7 +486,7 @@ Partial Public Class NonCS_Description
                         If od.Visible Or od.CommonLogicValue = CommonLogicValues.Conditional Then
                             Dim val1 As String = ""
                             Dim val2 As String = ""
-                            GetDimensionAndAnswerLookupValues(od, val1, val2)
+                            GetDimensionAndAnswerLookupValues(od, val1, val2, "")
                             Dim Opc As String = GetFirstTableEntry(UKs, key, val1, val2)
                             Dim custDesc As String = Desc_Dimension_AnswerDisplay(od, SourceCommon, Opc, DescriptionClass)
                             DescriptionClass.CustomDescriptionList(key).AddItem(nAnswerKey, custDesc, WindowCounter)

@@ -62,7 +62,7 @@ Partial Public Class NonCS_Description
 								L_sAnswerDisplay = Desc_Question_AnswerDisplay(GrilleQuestion, SourceCommon, _
 								 DescGroup.HeaderBackEndName, DescriptionClass, Nothing)
 							Else
-								L_sAnswerDisplay = Desc_Question_AnswerDisplay(GrilleQuestion, SourceCommon, DescGroup, Nothing)
+								L_sAnswerDisplay = Desc_Question_AnswerDisplay(GrilleQuestion, CType(SourceCommon, VSACommon), DescGroup, Nothing)
 							End If
 							If InStr(L_sAnswerDisplay, "!") = 0 Then
 								'if the answer contains the people viewable missing sign then we skip it from display

@@ -535,6 +535,13 @@ Partial Public Class NonCS_Description
 			Return m_sText
 		End Function
 
+		Private Iterator Function GetDebugProperties() As IEnumerable(Of KeyValuePair(Of String, String))
+			Yield New KeyValuePair(Of String, String)("Name", m_sSectionName)
+			Yield New KeyValuePair(Of String, String)("HeaderText", m_sHeaderText)
+			Yield New KeyValuePair(Of String, String)("Order", m_iOrder.ToString())
+			Yield New KeyValuePair(Of String, String)("Visible", m_bVisible.ToString())
+		End Function
+
 		Public Sub PrintDebugInfo(ByVal DebugXML As XmlWriter)
 
 			' Writes one Section element and closes everything it opens. The writer must be at a

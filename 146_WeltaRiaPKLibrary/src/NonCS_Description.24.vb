@@ -243,6 +243,13 @@ Partial Public Class NonCS_Description
 
 #Region "Debugging"
 
+        Private Iterator Function GetDebugProperties() As IEnumerable(Of KeyValuePair(Of String, String))
+            Yield New KeyValuePair(Of String, String)("KeyType", m_eKeyType.ToString())
+            Yield New KeyValuePair(Of String, String)("UnitIndex", m_iUnitIndex.ToString())
+            Yield New KeyValuePair(Of String, String)("SegmentPrefix", m_sSegmentPrefix)
+            Yield New KeyValuePair(Of String, String)("Visible", m_bVisible.ToString())
+        End Function
+
         Public Sub PrintDebugInfo(ByVal DebugXML As XmlWriter)
             ' Segment attributes are written before the Items child because XmlWriter does not
             ' accept attributes after element content.
@@ -641,6 +648,15 @@ Partial Public Class NonCS_Description
 #End Region
 
 #Region "Debugging"
+
+        Private Iterator Function GetDebugProperties() As IEnumerable(Of KeyValuePair(Of String, String))
+            Yield New KeyValuePair(Of String, String)("KeyID", m_sKeyID)
+            Yield New KeyValuePair(Of String, String)("ValueID", m_sValueID)
+            Yield New KeyValuePair(Of String, String)("KeyDisplay", m_sKeyDisplay)
+            Yield New KeyValuePair(Of String, String)("ValueDisplay", m_sValueDisplay)
+            Yield New KeyValuePair(Of String, String)("Order", m_iOrder.ToString())
+            Yield New KeyValuePair(Of String, String)("Visible", m_bVisible.ToString())
+        End Function
 
         Public Sub PrintDebugInfo(ByVal DebugXML As XmlWriter)
             ' Writes one empty Item element with the debug properties as attributes. The caller

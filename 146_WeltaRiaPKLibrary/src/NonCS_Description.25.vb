@@ -696,7 +696,7 @@ Partial Public Class NonCS_Description
         ''' A read for an unknown type or name stores 1 and returns it, so the getter can add
         ''' entries.
         ''' </summary>
-        Public Property SubunitIndex(ByVal SubunitType As SubUnitTypes, ByVal SubunitName As String) As Integer
+        Default Public Property SubunitIndex(ByVal SubunitType As SubUnitTypes, ByVal SubunitName As String) As Integer
             Get
                 If m_SubunitIndex.ContainsKey(SubunitType) Then
                     If m_SubunitIndex(SubunitType).ContainsKey(SubunitName) Then

@@ -489,6 +489,13 @@ Partial Public Class NonCS_Description
     End Sub
 
 
+    ''' <summary>
+    ''' A custom description is built from its template's rules; the others from the attribute tables.
+    ''' </summary>
+    Private Function IsCustomDescription(ByVal descr As Description) As Boolean
+        Return descr.IsRulesBased
+    End Function
+
     Private Sub BuildAttributeDescriptions(ByVal descriptions As IEnumerable(Of Description), ByVal Source As DescriptionSource)
 
         ' WindowSet information.
@@ -531,7 +538,7 @@ Partial Public Class NonCS_Description
 
 
         For index As Integer = 0 To Source.Mulls.Count - 1
-            Dim mull As WeltaRia.AMull = Source.Mulls(index)
+            Dim mull As Mull = Source.Mulls(index)
 
             AddMullData(descriptions, mull, index + 1)
         Next

@@ -514,6 +514,8 @@ Partial Public Class NonCS_Description
 
     Protected Const LINE_ITEM_DESCRIPTION_FIELD_NAME As String = "ShortDescription"
     Protected Const STANDARD_DESCRIPTION_NAME As String = "StandardDescription"
+    ''' <summary>The accessory description, taken for the line item after the standard one (named as "StandardDescription").</summary>
+    Protected Const AccessoryDescriptionName As String = "AccessoryDescription"
     Protected Const EXTRA_FIELD_PREFIX As String = "Description"
 #End Region
     Public Description_Settings As Struct_Description_Settings

@@ -678,6 +678,25 @@ Partial Public Class NonCS_Description
 #End Region
 
         ''' <summary>
+        ''' Adds the static text of an attribute description: each overall table record whose section (Attr2) is
+        ''' "Header" gives the section "Header - " and its text (Attr3) with that text as its one item, in the
+        ''' order its value gives (as UsesItem reads a record). A rules-based description gets its headers from
+        ''' its HEADER rules instead.
+        ''' </summary>
+        Public Sub AddStaticText()
+            If m_bIsRulesBased Then Exit Sub
+            For Each Record In (From AttRecord In Me.m_lstOverallTable _
+                                Where AttRecord.Attr2 = PARTIAL_DESCRIPTION_STATIC_TEXT_SECTION_PREFIX_TEXT_ONLY _
+                                Select AttRecord).ToList()
+                Dim order As Integer
+                If Integer.TryParse(Record.AttrValue, order) Then
+                    Dim sectionName As String = PARTIAL_DESCRIPTION_STATIC_TEXT_SECTION_PREFIX & Record.Attr3
+                    GetOrCreateSection(sectionName, sectionName, order).AddStaticTextItem(Record.Attr3, order)
+                End If
+            Next
+        End Sub
+
+        ''' <summary>
         ''' Sort will loop through all sections and then all items to set them up in proper order.
         ''' </summary>
         ''' <remarks>This is very important to call prior to running a print operation.</remarks>

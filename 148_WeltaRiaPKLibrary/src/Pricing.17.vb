@@ -210,13 +210,13 @@ Partial Public Class Pricing
             If aSQInches < 0.28 Then aSQInches = 0.28
             ' Areas below 0.28 were raised to 0.28 above, so small panes bill as 0.28. For
             ' example, 0.10 at a rate of 200 gives 56.00, not 20.00.
-            RoboverGlassPrice = Round(aSQInches * aGlassRate, 2)
+            RoboverGlassPrice = Math.Round(aSQInches * aGlassRate, 2)
         End If
         'Add shape upcharge
         RoboverGlassPrice = RoboverGlassPrice + ShapeCutPricing
 
         'Add RoboverSize Correction
-        RoboverGlassPrice = RoboverGlassPrice + Round(RoboverGlassPrice * RoboverSizeCorrection, 2)
+        RoboverGlassPrice = RoboverGlassPrice + Math.Round(RoboverGlassPrice * RoboverSizeCorrection, 2)
 
         'RETURN Price 
         Return RoboverGlassPrice

@@ -318,7 +318,7 @@ Partial Public Class Pricing
                 End If
 
             End If
-            sReturn = Round(sPrice, 1, 2)
+            sReturn = Round(sPrice, 1, RoundingDirections.Up)
 
         Catch ex As Exception
 
@@ -376,7 +376,7 @@ Partial Public Class Pricing
                 End If
 
             End If
-            sReturn = Round(sPrice, 1, 2)
+            sReturn = Round(sPrice, 1, RoundingDirections.Up)
 
         Catch ex As Exception
 
@@ -405,7 +405,7 @@ biz_exit:
 
             dPricePerLinearIn = Single.Parse(Me.GetGlassMouldingPricingData("PVC glass moulding price per linear inch", "0", "0"))
             dBasePrice = Single.Parse(Me.GetGlassMouldingPricingData("PVC glass moulding base price", "0", "0"))
-            sReturn = Round((((dGlassHeight + 2) + (dGlassWidth + 2)) * 2 * dPricePerLinearIn) + dBasePrice, 1, 2)
+            sReturn = Round((((dGlassHeight + 2) + (dGlassWidth + 2)) * 2 * dPricePerLinearIn) + dBasePrice, 1, RoundingDirections.Up)
 
         Catch ex As Exception
 
@@ -439,7 +439,7 @@ biz_exit:
 
             dPricePerLinearIn = Single.Parse(Me.GetGlassMouldingPricingData("PVC glass moulding price per linear inch", "0", "0"))
             dBasePrice = Single.Parse(Me.GetGlassMouldingPricingData("PVC glass moulding base price", "0", "0"))
-            sReturn = Round((((dGlassHeight + 2) + (dGlassWidth + 2)) * 2 * dPricePerLinearIn) + dBasePrice, 1, 2)
+            sReturn = Round((((dGlassHeight + 2) + (dGlassWidth + 2)) * 2 * dPricePerLinearIn) + dBasePrice, 1, RoundingDirections.Up)
 
         Catch ex As Exception
 
@@ -473,7 +473,7 @@ biz_exit:
 
             dPricePerLinearIn = Single.Parse(Me.GetGlassMouldingPricingData("PVC Contemporain glass moulding price per linear inch", "0", "0"))
             dBasePrice = Single.Parse(Me.GetGlassMouldingPricingData("PVC Contemporain glass moulding base price", "0", "0"))
-            sReturn = Round((((dGlassHeight + 2) + (dGlassWidth + 2)) * 2 * dPricePerLinearIn) + dBasePrice, 1, 2)
+            sReturn = Round((((dGlassHeight + 2) + (dGlassWidth + 2)) * 2 * dPricePerLinearIn) + dBasePrice, 1, RoundingDirections.Up)
 
         Catch ex As Exception
 

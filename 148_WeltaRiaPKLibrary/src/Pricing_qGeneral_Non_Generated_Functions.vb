@@ -19,24 +19,24 @@ Partial Public Class Pricing
 
 #Region "Get Window Discounts (FZ Only)"
 
-	Private Function GetWindowDiscountValueMonies(ByVal oC As VSACommon, ByVal DiscountType As Pricing.WindowCustomDiscount) As Single
+	Private Function GetWindowDiscountValueMonies(ByVal oC As VSACommon, ByVal DiscountType As WindowCustomDiscount) As Single
 		Dim WRK As Single = 0
 		Dim DiscountString As String = ""
 		Select Case DiscountType
-			Case Pricing.WindowCustomDiscount.Booking
+			Case WindowCustomDiscount.Booking
 				DiscountString = qDISCOUNTING_BOOKING_AMOUNT
-			Case Pricing.WindowCustomDiscount.Flyer
+			Case WindowCustomDiscount.Flyer
 				DiscountString = qDISCOUNTING_FLYER_AMOUNT
-			Case Pricing.WindowCustomDiscount.LowE
+			Case WindowCustomDiscount.LowE
 				DiscountString = qDISCOUNTING_LOWE_AMOUNT
-			Case Pricing.WindowCustomDiscount.Other
+			Case WindowCustomDiscount.Other
 				DiscountString = qDISCOUNTING_OTHER_AMOUNT
-			Case Pricing.WindowCustomDiscount.projects
+			Case WindowCustomDiscount.projects
 				DiscountString = qDISCOUNTING_PROJECTS_AMOUNT
 			' Promo reads the dollar amount question, not the percentage one.
-			Case Pricing.WindowCustomDiscount.Promo
+			Case WindowCustomDiscount.Promo
 				DiscountString = qDISCOUNTING_PROMOTIONAL_DISCOUNT_AMOUNT
-			Case Pricing.WindowCustomDiscount.showroom
+			Case WindowCustomDiscount.showroom
 				DiscountString = qDISCOUNTING_SHOWROOM_AMOUNT
 		End Select
 

@@ -561,10 +561,10 @@ namespace WeltaRia.UI
 			oPAI.Type = PropAttributeType.List;
 			oPAI.Locked = LockMirror;
 
-			// The list values are the integer values of MirrorAnswers. HandleMirrorChange receives
+			// The list values are the integer values of CommonMirrorAnswer. HandleMirrorChange receives
 			// them back through IntID.
-			oPAI.Values.Add( new PropListAnswer( BusinessLogicMulls.MIRROR_NO_DISPLAYNAME, (int)MirrorAnswers.No ) );
-            oPAI.Values.Add(new PropListAnswer(BusinessLogicMulls.MIRROR_YES_DISPLAYNAME, (int)MirrorAnswers.Yes));
+			oPAI.Values.Add( new PropListAnswer( BusinessLogicMulls.MIRROR_NO_DISPLAYNAME, (int)CommonMirrorAnswer.No ) );
+            oPAI.Values.Add(new PropListAnswer(BusinessLogicMulls.MIRROR_YES_DISPLAYNAME, (int)CommonMirrorAnswer.Yes));
 			
 			Cat.AttributePropItems.Add( oPAI );
 		}

@@ -2,6 +2,7 @@ using System.Collections;
 
 using WeltaRia.BusinessLogic;
 using DorroTo.PropControl;
+using ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.UI
 {

@@ -28,7 +28,7 @@ Partial Public Class GeneratedScript_Pricing
         End If
         ' dPriceModValue first holds the glass width, taken unrounded and then rounded up to 0.01.
         ' The next line replaces it with the price looked up by that width.
-        dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.NoRound, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
+        dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.None, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
         ' The lookup is made in the current price book, so the same width can price differently
         ' between books.
         dPriceModValue = DataAccess.LookupPricingDim("2023 PVC Glass Option LowE", "0", dPriceModValue, 0, , m_iPriceBookID)
@@ -58,7 +58,7 @@ EvaluateNext1:
                 End If
             End If
         End If
-        dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.NoRound, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
+        dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.None, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
         ' For series 21 and 22, Bronze and Grey share the GreyBronze table. Series 23 and 24 use
         ' the WS table in the next blocks.
         dPriceModValue = DataAccess.LookupPricingDim("2023 PVC Glass Option GreyBronze", "0", dPriceModValue, 0, , m_iPriceBookID)
@@ -84,7 +84,7 @@ EvaluateNext2:
                 End If
             End If
         End If
-        dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.NoRound, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
+        dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.None, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
         dPriceModValue = DataAccess.LookupPricingDim("2023 PVC WS Glass Option GreyBronze", "0", dPriceModValue, 0, , m_iPriceBookID)
         dStartingValue = dPriceModValue
         ' This also sets "Bronze Glass". The series here (23, 24) and in the block above (21, 22)
@@ -110,7 +110,7 @@ EvaluateNext3:
                 End If
             End If
         End If
-        dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.NoRound, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
+        dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.None, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
         dPriceModValue = DataAccess.LookupPricingDim("2023 PVC Glass Option GreyBronze", "0", dPriceModValue, 0, , m_iPriceBookID)
         dStartingValue = dPriceModValue
         winPMC.SetPriceModValue("Grey Glass", dPriceModValue)
@@ -134,7 +134,7 @@ EvaluateNext4:
                 End If
             End If
         End If
-        dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.NoRound, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
+        dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.None, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
         dPriceModValue = DataAccess.LookupPricingDim("2023 PVC WS Glass Option GreyBronze", "0", dPriceModValue, 0, , m_iPriceBookID)
         dStartingValue = dPriceModValue
         ' This also sets "Grey Glass". The series here (23, 24) never overlap those of the block
@@ -152,7 +152,7 @@ EvaluateNext5:
                 GoTo EvaluateNext6
             End If
         End If
-        dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.NoRound, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
+        dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.None, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
         ' Triple Thermo is priced only for series 23 and 24. Triple glazing on other series gets
         ' no mod from this block.
         dPriceModValue = DataAccess.LookupPricingDim("2023 PVC WS Glass Option Triple Thermo", "0", dPriceModValue, 0, , m_iPriceBookID)
@@ -170,7 +170,7 @@ EvaluateNext6:
                 GoTo EvaluateNext7
             End If
         End If
-        dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.NoRound, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
+        dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.None, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
         dPriceModValue = DataAccess.LookupPricingDim("2023 PVC WS Glass Option Laminated", "0", dPriceModValue, 0, , m_iPriceBookID)
         dStartingValue = dPriceModValue
         winPMC.SetPriceModValue("Laminated Glass", dPriceModValue)
@@ -198,7 +198,7 @@ EvaluateNext7:
                 End If
             End If
         End If
-        dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.NoRound, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
+        dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.None, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
         dPriceModValue = DataAccess.LookupPricingDim("2023 PVC WS Glass Option Internal Blinds", "0", dPriceModValue, 0, , m_iPriceBookID)
         dStartingValue = dPriceModValue
         winPMC.SetPriceModValue("Internal Blinds", dPriceModValue)
@@ -275,7 +275,7 @@ EvaluateNext3:
         ' This is always true. The caller has already picked the series, so the mod is applied
         ' unconditionally.
         If True Then
-            dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.NoRound, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
+            dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.None, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
             ' This table serves series 21 and 22. R89054 uses a WS table for series 23 and 24
             ' under the same mod name.
             dPriceModValue = DataAccess.LookupPricingDim("2023 PVC Glass Option Stock LowE PLUS 610", "0", dPriceModValue, 0, , m_iPriceBookID)
@@ -290,7 +290,7 @@ EvaluateNext3:
         Dim dStartingValue As Single
         ' This is always true. The caller has already limited entry to series 23 and 24.
         If True Then
-            dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.NoRound, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
+            dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.None, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
             dPriceModValue = DataAccess.LookupPricingDim("2023 PVC WS Glass Option Stock LowEPlus 610", "0", dPriceModValue, 0, , m_iPriceBookID)
             dStartingValue = dPriceModValue
             winPMC.SetPriceModValue("LowE-Plus Glass", dPriceModValue)
@@ -322,7 +322,7 @@ EvaluateNext1:
         Dim dStartingValue As Single
         ' This is always true. The caller has already limited entry to series 23 and 24.
         If True Then
-            dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.NoRound, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
+            dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.None, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
             dPriceModValue = DataAccess.LookupPricingDim("2023 PVC WS Glass Option TT PrimeLowE", "0", dPriceModValue, 0, , m_iPriceBookID)
             dStartingValue = dPriceModValue
             winPMC.SetPriceModValue("Prime LowE Glass", dPriceModValue)
@@ -369,7 +369,7 @@ EvaluateNext3:
         Dim dStartingValue As Single
         ' This is always true. The caller has already limited entry to series 21 and 22.
         If True Then
-            dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.NoRound, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
+            dPriceModValue = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Width, RoundingDirections.None, 0.01, RoundingDirections.Up, 0.01, "GlassWidthCalculated")
             ' Both R90425 and R90435 set "Prime LowE Glass". R90425 is reached only for double
             ' glazing and R90435 only for triple, so both can never apply to one unit.
             dPriceModValue = DataAccess.LookupPricingDim("2023 PVC Glass Option Prime LowE", "0", dPriceModValue, 0, , m_iPriceBookID)

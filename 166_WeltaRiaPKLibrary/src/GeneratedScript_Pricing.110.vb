@@ -46,7 +46,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 88408, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 88408, val1, False)
 
         End If
         If (winProps.DV24_FrameHeightValue > 81.5) Then
@@ -57,7 +57,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 88411, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 88411, val1, False)
 
         End If
 
@@ -178,7 +178,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 88821, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 88821, val1, False)
 
         End If
         If (winProps.DV24_FrameHeightValue > 81.5) Then
@@ -189,7 +189,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 88819, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 88819, val1, False)
 
         End If
 
@@ -213,7 +213,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 88823, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 88823, val1, False)
 
         End If
         If (winProps.DV24_FrameHeightValue > 81.5) Then
@@ -224,7 +224,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 88824, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 88824, val1, False)
 
         End If
 
@@ -249,7 +249,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 88904, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 88904, val1, False)
 
         End If
         If (winProps.DV24_FrameHeightValue > 81.5) Then
@@ -260,7 +260,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 88905, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 88905, val1, False)
 
         End If
 
@@ -285,7 +285,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 89385, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 89385, val1, False)
 
         End If
         If (winProps.DV24_FrameHeightValue > 81.5) Then
@@ -296,7 +296,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 89386, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 89386, val1, False)
 
         End If
 
@@ -325,7 +325,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 88415, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 88415, val1, False)
 
         End If
         If (winProps.DV24_FrameHeightValue > 81.5) Then
@@ -336,7 +336,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 88825, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 88825, val1, False)
 
         End If
 
@@ -442,7 +442,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 88826, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 88826, val1, False)
 
         End If
         If (winProps.DV24_FrameHeightValue > 81.5) Then
@@ -453,7 +453,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 88568, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 88568, val1, False)
 
         End If
 
@@ -477,7 +477,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 88829, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 88829, val1, False)
 
         End If
         If (winProps.DV24_FrameHeightValue > 81.5) Then
@@ -488,7 +488,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 88830, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 88830, val1, False)
 
         End If
 
@@ -512,7 +512,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 88907, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 88907, val1, False)
 
         End If
         If (winProps.DV24_FrameHeightValue > 81.5) Then
@@ -523,7 +523,7 @@ Partial Public Class GeneratedScript_Pricing
 
             winPMC.SetPriceModValue("Base Price", val2)
 
-            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, [ZALDETIA].ParadigmPlus.SubUnitTypes), -1.0F, "=", 88908, val1, False)
+            AddPricingHistory("Base Price", val2, iUnit, -1.0F, CType(-1, SubUnitTypes), -1.0F, "=", 88908, val1, False)
 
         End If
 

@@ -64,7 +64,7 @@ Partial Public Class GeneratedScript_Pricing
             ' requested. It is then replaced by the price looked up with that width as x and 0.0
             ' as y. Each band reads its own table, and this lowest band uses the name with no
             ' height suffix.
-            dPrice = DataAccess.LookupPricingDim("Transom Rect Glue Chip", "0", dPrice, 0.0#, , m_iPriceBookID)
+            dPrice = DataAccess.LookupPricingDim("Transom Rect Glue Chip", "0", dPrice, 0.0!, , m_iPriceBookID)
             gdPrice = dPrice
             ' This replaces the placeholder for the same key, so only one "Glue Chip Glass" value
             ' remains in the container.
@@ -79,7 +79,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteHeight131999 Then
             'Add Width: BGP=Transom Rect Glue Chip H12 LookupPricingDim BGP=MULTIPLE yr=0 x=( Width ) y=( 0 ) -- Set Glue Chip -- LOOKUP
             dPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.OverallDimensions1, RoundingDirections.RoundUp, 0.01, RoundingDirections.RoundNone, 0.01, "Frame Width")
-            dPrice = DataAccess.LookupPricingDim("Transom Rect Glue Chip H12", "0", dPrice, 0.0#, , m_iPriceBookID)
+            dPrice = DataAccess.LookupPricingDim("Transom Rect Glue Chip H12", "0", dPrice, 0.0!, , m_iPriceBookID)
             gdPrice = dPrice
             winPMC.SetPriceModValue("Glue Chip Glass", dPrice)
             AddPricingHistory("Glue Chip Glass", dPrice, iUnit, -1.0#, -1, -1.0#, "=", 64171, gdPrice)
@@ -92,7 +92,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteHeight202799 Then
             'Add Width: BGP=Transom Rect Glue Chip H20 LookupPricingDim BGP=MULTIPLE yr=0 x=( Width ) y=( 0 ) -- Set Glue Chip -- LOOKUP
             dPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.OverallDimensions1, RoundingDirections.RoundUp, 0.01, RoundingDirections.RoundNone, 0.01, "Frame Width")
-            dPrice = DataAccess.LookupPricingDim("Transom Rect Glue Chip H20", "0", dPrice, 0.0#, , m_iPriceBookID)
+            dPrice = DataAccess.LookupPricingDim("Transom Rect Glue Chip H20", "0", dPrice, 0.0!, , m_iPriceBookID)
             gdPrice = dPrice
             winPMC.SetPriceModValue("Glue Chip Glass", dPrice)
             AddPricingHistory("Glue Chip Glass", dPrice, iUnit, -1.0#, -1, -1.0#, "=", 64172, gdPrice)
@@ -105,7 +105,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteHeight2836 Then
             'Add Width: BGP=Transom Rect Glue Chip H28 LookupPricingDim BGP=MULTIPLE yr=0 x=( Width ) y=( 0 ) -- Set Glue Chip -- LOOKUP
             dPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.OverallDimensions1, RoundingDirections.RoundUp, 0.01, RoundingDirections.RoundNone, 0.01, "Frame Width")
-            dPrice = DataAccess.LookupPricingDim("Transom Rect Glue Chip H28", "0", dPrice, 0.0#, , m_iPriceBookID)
+            dPrice = DataAccess.LookupPricingDim("Transom Rect Glue Chip H28", "0", dPrice, 0.0!, , m_iPriceBookID)
             gdPrice = dPrice
             winPMC.SetPriceModValue("Glue Chip Glass", dPrice)
             AddPricingHistory("Glue Chip Glass", dPrice, iUnit, -1.0#, -1, -1.0#, "=", 64173, gdPrice)
@@ -152,7 +152,7 @@ Partial Public Class GeneratedScript_Pricing
             dPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.OverallDimensions1, RoundingDirections.RoundUp, 0.01, RoundingDirections.RoundNone, 0.01, "Frame Width")
             ' The table name picks the height band, and the frame width held in dPrice is the
             ' lookup key.
-            dPrice = DataAccess.LookupPricingDim("Transom Rect Pinhead", "0", dPrice, 0.0#, , m_iPriceBookID)
+            dPrice = DataAccess.LookupPricingDim("Transom Rect Pinhead", "0", dPrice, 0.0!, , m_iPriceBookID)
             gdPrice = dPrice
             winPMC.SetPriceModValue("Pinhead Glass", dPrice)
             AddPricingHistory("Pinhead Glass", dPrice, iUnit, -1.0#, -1, -1.0#, "=", 64210, gdPrice)
@@ -165,7 +165,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteHeight131999 Then
             'Add Width: BGP=Transom Rect Pinhead H12 LookupPricingDim BGP=MULTIPLE yr=0 x=( Width ) y=( 0 ) -- Set Pinhead -- LOOKUP
             dPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.OverallDimensions1, RoundingDirections.RoundUp, 0.01, RoundingDirections.RoundNone, 0.01, "Frame Width")
-            dPrice = DataAccess.LookupPricingDim("Transom Rect Pinhead H12", "0", dPrice, 0.0#, , m_iPriceBookID)
+            dPrice = DataAccess.LookupPricingDim("Transom Rect Pinhead H12", "0", dPrice, 0.0!, , m_iPriceBookID)
             gdPrice = dPrice
             winPMC.SetPriceModValue("Pinhead Glass", dPrice)
             AddPricingHistory("Pinhead Glass", dPrice, iUnit, -1.0#, -1, -1.0#, "=", 64211, gdPrice)
@@ -178,7 +178,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteHeight202799 Then
             'Add Width: BGP=Transom Rect Pinhead H20 LookupPricingDim BGP=MULTIPLE yr=0 x=( Width ) y=( 0 ) -- Set Pinhead -- LOOKUP
             dPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.OverallDimensions1, RoundingDirections.RoundUp, 0.01, RoundingDirections.RoundNone, 0.01, "Frame Width")
-            dPrice = DataAccess.LookupPricingDim("Transom Rect Pinhead H20", "0", dPrice, 0.0#, , m_iPriceBookID)
+            dPrice = DataAccess.LookupPricingDim("Transom Rect Pinhead H20", "0", dPrice, 0.0!, , m_iPriceBookID)
             gdPrice = dPrice
             winPMC.SetPriceModValue("Pinhead Glass", dPrice)
             AddPricingHistory("Pinhead Glass", dPrice, iUnit, -1.0#, -1, -1.0#, "=", 64212, gdPrice)
@@ -191,7 +191,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteHeight2836 Then
             'Add Width: BGP=Transom Rect Pinhead H28 LookupPricingDim BGP=MULTIPLE yr=0 x=( Width ) y=( 0 ) -- Set Pinhead -- LOOKUP
             dPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.OverallDimensions1, RoundingDirections.RoundUp, 0.01, RoundingDirections.RoundNone, 0.01, "Frame Width")
-            dPrice = DataAccess.LookupPricingDim("Transom Rect Pinhead H28", "0", dPrice, 0.0#, , m_iPriceBookID)
+            dPrice = DataAccess.LookupPricingDim("Transom Rect Pinhead H28", "0", dPrice, 0.0!, , m_iPriceBookID)
             gdPrice = dPrice
             winPMC.SetPriceModValue("Pinhead Glass", dPrice)
             AddPricingHistory("Pinhead Glass", dPrice, iUnit, -1.0#, -1, -1.0#, "=", 64213, gdPrice)
@@ -236,7 +236,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteHeight101299 Then
             'Add Width: BGP=Transom Rect Sandblast LookupPricingDim BGP=MULTIPLE yr=0 x=( Width ) y=( 0 ) -- Set Sandblast -- LOOKUP
             dPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.OverallDimensions1, RoundingDirections.RoundUp, 0.01, RoundingDirections.RoundNone, 0.01, "Frame Width")
-            dPrice = DataAccess.LookupPricingDim("Transom Rect Sandblast", "0", dPrice, 0.0#, , m_iPriceBookID)
+            dPrice = DataAccess.LookupPricingDim("Transom Rect Sandblast", "0", dPrice, 0.0!, , m_iPriceBookID)
             gdPrice = dPrice
             winPMC.SetPriceModValue("Sandblast Glass", dPrice)
             AddPricingHistory("Sandblast Glass", dPrice, iUnit, -1.0#, -1, -1.0#, "=", 64160, gdPrice)
@@ -249,7 +249,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteHeight131999 Then
             'Add Width: BGP=Transom Rect Sandblast H12 LookupPricingDim BGP=MULTIPLE yr=0 x=( Width ) y=( 0 ) -- Set Sandblast -- LOOKUP
             dPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.OverallDimensions1, RoundingDirections.RoundUp, 0.01, RoundingDirections.RoundNone, 0.01, "Frame Width")
-            dPrice = DataAccess.LookupPricingDim("Transom Rect Sandblast H12", "0", dPrice, 0.0#, , m_iPriceBookID)
+            dPrice = DataAccess.LookupPricingDim("Transom Rect Sandblast H12", "0", dPrice, 0.0!, , m_iPriceBookID)
             gdPrice = dPrice
             winPMC.SetPriceModValue("Sandblast Glass", dPrice)
             AddPricingHistory("Sandblast Glass", dPrice, iUnit, -1.0#, -1, -1.0#, "=", 64161, gdPrice)
@@ -262,7 +262,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteHeight202799 Then
             'Add Width: BGP=Transom Rect Sandblast H20 LookupPricingDim BGP=MULTIPLE yr=0 x=( Width ) y=( 0 ) -- Set Sandblast -- LOOKUP
             dPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.OverallDimensions1, RoundingDirections.RoundUp, 0.01, RoundingDirections.RoundNone, 0.01, "Frame Width")
-            dPrice = DataAccess.LookupPricingDim("Transom Rect Sandblast H20", "0", dPrice, 0.0#, , m_iPriceBookID)
+            dPrice = DataAccess.LookupPricingDim("Transom Rect Sandblast H20", "0", dPrice, 0.0!, , m_iPriceBookID)
             gdPrice = dPrice
             winPMC.SetPriceModValue("Sandblast Glass", dPrice)
             AddPricingHistory("Sandblast Glass", dPrice, iUnit, -1.0#, -1, -1.0#, "=", 64162, gdPrice)
@@ -275,7 +275,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteHeight2836 Then
             'Add Width: BGP=Transom Rect Sandblast H28 LookupPricingDim BGP=MULTIPLE yr=0 x=( Width ) y=( 0 ) -- Set Sandblast -- LOOKUP
             dPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.OverallDimensions1, RoundingDirections.RoundUp, 0.01, RoundingDirections.RoundNone, 0.01, "Frame Width")
-            dPrice = DataAccess.LookupPricingDim("Transom Rect Sandblast H28", "0", dPrice, 0.0#, , m_iPriceBookID)
+            dPrice = DataAccess.LookupPricingDim("Transom Rect Sandblast H28", "0", dPrice, 0.0!, , m_iPriceBookID)
             gdPrice = dPrice
             winPMC.SetPriceModValue("Sandblast Glass", dPrice)
             AddPricingHistory("Sandblast Glass", dPrice, iUnit, -1.0#, -1, -1.0#, "=", 64163, gdPrice)
@@ -320,7 +320,7 @@ Partial Public Class GeneratedScript_Pricing
             dPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.OverallDimensions1, RoundingDirections.RoundUp, 0.01, RoundingDirections.RoundNone, 0.01, "Frame Width")
             ' The width in dPrice is the x key. The result replaces the placeholder under "Triple
             ' Thermo".
-            dPrice = DataAccess.LookupPricingDim("Transom Rect Triple LowE", "0", dPrice, 0.0#, , m_iPriceBookID)
+            dPrice = DataAccess.LookupPricingDim("Transom Rect Triple LowE", "0", dPrice, 0.0!, , m_iPriceBookID)
             gdPrice = dPrice
             winPMC.SetPriceModValue("Triple Thermo", dPrice)
             AddPricingHistory("Triple Thermo", dPrice, iUnit, -1.0#, -1, -1.0#, "=", 64282, gdPrice)
@@ -333,7 +333,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteHeight131999 Then
             'Add Width: BGP=Transom Rect Triple LowE H12 LookupPricingDim BGP=MULTIPLE yr=0 x=( Width ) y=( 0 ) -- Set Triple LowE -- LOOKUP
             dPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.OverallDimensions1, RoundingDirections.RoundUp, 0.01, RoundingDirections.RoundNone, 0.01, "Frame Width")
-            dPrice = DataAccess.LookupPricingDim("Transom Rect Triple LowE H12", "0", dPrice, 0.0#, , m_iPriceBookID)
+            dPrice = DataAccess.LookupPricingDim("Transom Rect Triple LowE H12", "0", dPrice, 0.0!, , m_iPriceBookID)
             gdPrice = dPrice
             winPMC.SetPriceModValue("Triple Thermo", dPrice)
             AddPricingHistory("Triple Thermo", dPrice, iUnit, -1.0#, -1, -1.0#, "=", 64283, gdPrice)
@@ -346,7 +346,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteHeight202799 Then
             'Add Width: BGP=Transom Rect Triple LowE H20 LookupPricingDim BGP=MULTIPLE yr=0 x=( Width ) y=( 0 ) -- Set Triple LowE -- LOOKUP
             dPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.OverallDimensions1, RoundingDirections.RoundUp, 0.01, RoundingDirections.RoundNone, 0.01, "Frame Width")
-            dPrice = DataAccess.LookupPricingDim("Transom Rect Triple LowE H20", "0", dPrice, 0.0#, , m_iPriceBookID)
+            dPrice = DataAccess.LookupPricingDim("Transom Rect Triple LowE H20", "0", dPrice, 0.0!, , m_iPriceBookID)
             gdPrice = dPrice
             winPMC.SetPriceModValue("Triple Thermo", dPrice)
             AddPricingHistory("Triple Thermo", dPrice, iUnit, -1.0#, -1, -1.0#, "=", 64284, gdPrice)
@@ -359,7 +359,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteHeight2836 Then
             'Add Width: BGP=Transom Rect Triple LowE H28 LookupPricingDim BGP=MULTIPLE yr=0 x=( Width ) y=( 0 ) -- Set Triple LowE -- LOOKUP
             dPrice = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.OverallDimensions1, RoundingDirections.RoundUp, 0.01, RoundingDirections.RoundNone, 0.01, "Frame Width")
-            dPrice = DataAccess.LookupPricingDim("Transom Rect Triple LowE H28", "0", dPrice, 0.0#, , m_iPriceBookID)
+            dPrice = DataAccess.LookupPricingDim("Transom Rect Triple LowE H28", "0", dPrice, 0.0!, , m_iPriceBookID)
             gdPrice = dPrice
             winPMC.SetPriceModValue("Triple Thermo", dPrice)
             AddPricingHistory("Triple Thermo", dPrice, iUnit, -1.0#, -1, -1.0#, "=", 64285, gdPrice)

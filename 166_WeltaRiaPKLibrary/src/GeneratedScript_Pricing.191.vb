@@ -12,7 +12,7 @@ Partial Public Class GeneratedScript_Pricing
     ''' are no windows.
     ''' </summary>
     <WeltaRia.JitInPKCaching()> _
-    Private Sub GeneratePriceMods_PB8_S4(ByVal wrapProps As WrapInfo_PB8, ByVal lWsInfos() As WindowSetInfo_PB8, ByVal lWinInfos() As WindowInfo_PB8, ByVal lGaInfos() As GrilleAppInfo_PB8, ByVal lGlassInfos() As GlassInfo_PB8)
+    Private Sub GeneratePriceMods_PB8_S4(ByVal wrapProps As WrapInfo_PB8, ByVal lWsInfos() As WindowSetInfo_PB8, ByVal lWinInfos() As WindowInfo_PB8, ByVal lGaInfos() As GrilleAppInfo_PB8, ByVal lGlassInfos As GlassInfo_PB8()())
         ' These lookup inputs are reused by each price-book block. Every block sets all three
         ' before its lookup.
         Dim sPDataAttr As String = ""

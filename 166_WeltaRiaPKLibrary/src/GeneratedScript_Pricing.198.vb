@@ -392,7 +392,7 @@ Partial Public Class GeneratedScript_Pricing
             temp_Value = temp_Value * winPMC.GetPriceModValue("Lite Price")
             ' The stored and logged Lite Price is the product rounded to one decimal place, not
             ' the raw Single result.
-            temp_Value = Round(temp_Value, 1)
+            temp_Value = Math.Round(temp_Value, 1)
             winPMC.SetPriceModValue("Lite Price", temp_Value)
             ' The history entry logs the multiplier as val with "x", so the product has to be read
             ' from temp_Value.

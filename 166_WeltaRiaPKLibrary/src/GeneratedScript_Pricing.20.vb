@@ -19,10 +19,10 @@ Partial Public Class GeneratedScript_Pricing
         Dim fVal As Single
         Dim fOutput As Single
         Dim wsInfo As WindowSetInfo_PB1
-        Dim wrapPriceModList As List(Of PriceModContainer)
+        Dim wrapPriceModList As PriceModContainer
         Dim wrapPriceModContainer As PriceModContainer
         Dim performTests As Boolean
-        Dim wrapSubUnitPriceModList As List(Of PriceModContainer)
+        Dim wrapSubUnitPriceModList As PriceModContainer
         Dim winInfo As WindowInfo_PB1
         Dim gaInfo As GrilleAppInfo_PB1
         ' Starts as Nothing, so if no window set matches the first unit, the sub-rules for

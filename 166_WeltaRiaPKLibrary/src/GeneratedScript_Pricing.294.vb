@@ -196,7 +196,7 @@ Partial Public Class GeneratedScript_Pricing
             'RS Pricing Dimension lookup
             fBasePrice = winPMC.ContainingUnit.Width
             ' The lookup is keyed on the containing unit's width and the current price book.
-            fBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon 5-9", "0", fBasePrice, 0.0#, CType(0, PricingReturnCodes), m_iPriceBookID)
+            fBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon 5-9", "0", fBasePrice, 0.0!, CType(0, PricingReturnCodes), m_iPriceBookID)
             fStoredBasePrice = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
             AddPricingHistory("Base Price", fBasePrice, iUnit, -1.0#, CType(-1, WeltaRia.SubUnitTypes), -1.0#, "=", 77935, fStoredBasePrice, False)
@@ -211,7 +211,7 @@ Partial Public Class GeneratedScript_Pricing
             'Label
             'RS Pricing Dimension lookup
             fBasePrice = winPMC.ContainingUnit.Width
-            fBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon 9-12", "0", fBasePrice, 0.0#, CType(0, PricingReturnCodes), m_iPriceBookID)
+            fBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon 9-12", "0", fBasePrice, 0.0!, CType(0, PricingReturnCodes), m_iPriceBookID)
             fStoredBasePrice = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
             AddPricingHistory("Base Price", fBasePrice, iUnit, -1.0#, CType(-1, WeltaRia.SubUnitTypes), -1.0#, "=", 77936, fStoredBasePrice, False)
@@ -260,7 +260,7 @@ Partial Public Class GeneratedScript_Pricing
             AddPricingHistory("Pinhead Glass", fBasePrice, iUnit, -1.0#, CType(-1, WeltaRia.SubUnitTypes), -1.0#, "=", 78215, fStoredBasePrice, False)
             'RS Pricing Dimension lookup
             fBasePrice = winPMC.ContainingUnit.Width
-            fBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon Glass Pinhead", "0", fBasePrice, 0.0#, CType(0, PricingReturnCodes), m_iPriceBookID)
+            fBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon Glass Pinhead", "0", fBasePrice, 0.0!, CType(0, PricingReturnCodes), m_iPriceBookID)
             fStoredBasePrice = fBasePrice
             winPMC.SetPriceModValue("Pinhead Glass", fBasePrice)
             AddPricingHistory("Pinhead Glass", fBasePrice, iUnit, -1.0#, CType(-1, WeltaRia.SubUnitTypes), -1.0#, "=", 78216, fStoredBasePrice, False)
@@ -286,7 +286,7 @@ Partial Public Class GeneratedScript_Pricing
             AddPricingHistory("Glue Chip Glass", fBasePrice, iUnit, -1.0#, CType(-1, WeltaRia.SubUnitTypes), -1.0#, "=", 78217, fStoredBasePrice, False)
             'RS Pricing Dimension lookup
             fBasePrice = winPMC.ContainingUnit.Width
-            fBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon Glass Glue Chip", "0", fBasePrice, 0.0#, CType(0, PricingReturnCodes), m_iPriceBookID)
+            fBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon Glass Glue Chip", "0", fBasePrice, 0.0!, CType(0, PricingReturnCodes), m_iPriceBookID)
             fStoredBasePrice = fBasePrice
             winPMC.SetPriceModValue("Glue Chip Glass", fBasePrice)
             AddPricingHistory("Glue Chip Glass", fBasePrice, iUnit, -1.0#, CType(-1, WeltaRia.SubUnitTypes), -1.0#, "=", 78218, fStoredBasePrice, False)
@@ -311,7 +311,7 @@ Partial Public Class GeneratedScript_Pricing
             'RS Pricing Dimension lookup
             fBasePrice = winPMC.ContainingUnit.Width
             ' The table is named for both bronze and grey glass and is keyed on the unit's width.
-            fBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon Glass Bronze Or Grey", "0", fBasePrice, 0.0#, CType(0, PricingReturnCodes), m_iPriceBookID)
+            fBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon Glass Bronze Or Grey", "0", fBasePrice, 0.0!, CType(0, PricingReturnCodes), m_iPriceBookID)
             fStoredBasePrice = fBasePrice
             winPMC.SetPriceModValue("Bronze Glass", fBasePrice)
             AddPricingHistory("Bronze Glass", fBasePrice, iUnit, -1.0#, CType(-1, WeltaRia.SubUnitTypes), -1.0#, "=", 78220, fStoredBasePrice, False)

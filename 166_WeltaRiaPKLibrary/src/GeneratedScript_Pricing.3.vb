@@ -156,7 +156,7 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
 
             ' The second argument is the fixed text "0" in every lookup here. For units with no
             ' configuration the PC slot is empty.
-            fltCalcVal = PKLibrary4.VSAPKLibrary.DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
+            fltCalcVal = DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
 
             fltTmpVal = fltCalcVal
 
@@ -174,7 +174,7 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
             sPC = CStr(oWInfo.iBasePType)
             sPCGroup = "Custom Height Post or Astragal w.Sidelite"
 
-            fltCalcVal = PKLibrary4.VSAPKLibrary.DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
+            fltCalcVal = DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
 
             fltTmpVal = fltCalcVal
 
@@ -516,7 +516,7 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
             sPC = CStr(oWInfo.iPConf)
             sPCGroup = "InteriorCappingPVC"
 
-            fltCalcVal = PKLibrary4.VSAPKLibrary.DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
+            fltCalcVal = DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
 
             fltTmpVal = fltCalcVal
 
@@ -534,7 +534,7 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
             sPC = CStr(oWInfo.iBasePType)
             sPCGroup = "Brickmould"
 
-            fltCalcVal = PKLibrary4.VSAPKLibrary.DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
+            fltCalcVal = DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
 
             fltTmpVal = fltCalcVal
 
@@ -550,7 +550,7 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
             sPC = CStr(oWInfo.iBasePType)
             sPCGroup = "Brickmould"
 
-            fltCalcVal = PKLibrary4.VSAPKLibrary.DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
+            fltCalcVal = DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
 
             ' The multiplier is applied before fltTmpVal is taken, so the history records the
             ' scaled result with "=" and not the factor. A lookup of 40 is recorded as 60.
@@ -572,7 +572,7 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
             sPC = CStr(oWInfo.iBasePType)
             sPCGroup = "Brickmould"
 
-            fltCalcVal = PKLibrary4.VSAPKLibrary.DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
+            fltCalcVal = DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
 
             fltCalcVal *= CSng(2)
 
@@ -592,7 +592,7 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
             sPC = CStr(oWInfo.iBasePType)
             sPCGroup = "Brickmould"
 
-            fltCalcVal = PKLibrary4.VSAPKLibrary.DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
+            fltCalcVal = DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
 
             fltCalcVal *= CSng(2.5)
 
@@ -612,7 +612,7 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
             sPC = oWInfo.QV22_Frame_PVCMultipurposemouldingAnswer
             sPCGroup = "PVC Multipurpose Moulding"
 
-            fltCalcVal = PKLibrary4.VSAPKLibrary.DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
+            fltCalcVal = DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
 
             fltTmpVal = fltCalcVal
 
@@ -631,7 +631,7 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
             sPC = CStr(oWInfo.iPConf)
             sPCGroup = "PVC Multipurpose Moulding w. Sidelite"
 
-            fltCalcVal = PKLibrary4.VSAPKLibrary.DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
+            fltCalcVal = DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
 
             fltTmpVal = fltCalcVal
 
@@ -649,7 +649,7 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
             sPC = oWInfo.QV22_Frame_PVCMultipurposemouldingAnswer
             sPCGroup = "PVC Multipurpose Moulding"
 
-            fltCalcVal = PKLibrary4.VSAPKLibrary.DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
+            fltCalcVal = DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
 
             fltTmpVal = fltCalcVal
 
@@ -665,7 +665,7 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
             sPC = CStr(oWInfo.iPConf)
             sPCGroup = "PVC Multipurpose Moulding w. Sidelite"
 
-            fltCalcVal = PKLibrary4.VSAPKLibrary.DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
+            fltCalcVal = DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
 
             fltTmpVal = fltCalcVal
 
@@ -788,7 +788,7 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
             sPC = CStr(oWInfo.iPConf)
             sPCGroup = "Ext Capping - PVC"
 
-            fltCalcVal = PKLibrary4.VSAPKLibrary.DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
+            fltCalcVal = DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
 
             fltTmpVal = fltCalcVal
 
@@ -823,7 +823,7 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
             sPC = CStr(oWInfo.iPConf)
             sPCGroup = "Ext Capping - White ALUM"
 
-            fltCalcVal = PKLibrary4.VSAPKLibrary.DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
+            fltCalcVal = DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
 
             fltTmpVal = fltCalcVal
 
@@ -859,7 +859,7 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
             sPC = String.Empty
             sPCGroup = "Ext Extension - Wood half to 2"
 
-            fltCalcVal = PKLibrary4.VSAPKLibrary.DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
+            fltCalcVal = DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
 
             fltTmpVal = fltCalcVal
 
@@ -897,7 +897,7 @@ Private Sub GeneratePriceMods_PB1_S2(ByVal wrapProps As WrapInfo_PB1, ByVal lWsI
             ' The group name ends with a space. Lookups match on this exact text.
             sPCGroup = "Ext Extension - Wood w.Sidelite under "
 
-            fltCalcVal = PKLibrary4.VSAPKLibrary.DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
+            fltCalcVal = DataAccess.LookupPricingAttr(sPCGroup, "0", sBaseProdType, sPC, m_iPriceBookID)
 
             fltTmpVal = fltCalcVal
 

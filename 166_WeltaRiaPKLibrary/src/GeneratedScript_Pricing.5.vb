@@ -8,7 +8,7 @@ Partial Public Class GeneratedScript_Pricing
     ''' says how it combined with the earlier value.
     ''' </summary>
     <JitInPKCachingAttribute()>
-    Private Sub GeneratePriceMods_PB1_S4(ByVal wrapProps As WrapInfo_PB1, ByVal lWsInfos() As WindowSetInfo_PB1, ByVal lWinInfos() As WindowInfo_PB1, ByVal lGaInfos() As GrilleAppInfo_PB1, ByVal lGlassInfos() As GlassInfo_PB1)
+    Private Sub GeneratePriceMods_PB1_S4(ByVal wrapProps As WrapInfo_PB1, ByVal lWsInfos() As WindowSetInfo_PB1, ByVal lWinInfos() As WindowInfo_PB1, ByVal lGaInfos() As GrilleAppInfo_PB1, ByVal lGlassInfos As GlassInfo_PB1()())
 
         ' fVal1 is the value that gets stored. fVal2 is the amount logged in the history as
         ' this step's own part: the lookup before anything is added, or the factor before it

@@ -15,7 +15,7 @@ Partial Public Class GeneratedScript_Pricing
 	<JitInPKCaching()> _
 	Private Sub GeneratePriceMods_PB7_R62917(ByVal wsProps As WindowSetInfo_PB7, ByVal winProps As WindowInfo_PB7, ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUnit As Integer)
 
-		Dim oPM As PriceMod
+		Dim oPM As ScriptPriceMod
 		Dim dMultiplier As Single
 		Dim iPriceModType As Integer
 		Dim dMPLineCost As Single

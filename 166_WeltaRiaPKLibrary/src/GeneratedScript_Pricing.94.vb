@@ -370,15 +370,15 @@ Partial Public Class GeneratedScript_Pricing
          winProps.iSeriesID = 21 AndAlso _
          winProps.QV35_UnitType_ProductBrandingAnswer = "Standard" AndAlso _
          IsVisible(winProps.Q35_UnitType_ProductBranding) AndAlso _
-         IsClientIDR1478(winPMC) OrElse _
+         CustomCondition("IsClientIDR1478", New CustomPricingConditionParam(winPMC, m_iPriceBookID)) OrElse _
          winProps.iSeriesID = 21 AndAlso _
          winProps.QV35_UnitType_ProductBrandingAnswer = "Standard" AndAlso _
          IsVisible(winProps.Q35_UnitType_ProductBranding) AndAlso _
-         IsClientIDR1618(winPMC) OrElse _
+         CustomCondition("IsClientIDR1618", New CustomPricingConditionParam(winPMC, m_iPriceBookID)) OrElse _
          winProps.iSeriesID = 23 AndAlso _
-         IsClientIDR1478(winPMC) OrElse _
+         CustomCondition("IsClientIDR1478", New CustomPricingConditionParam(winPMC, m_iPriceBookID)) OrElse _
          winProps.iSeriesID = 23 AndAlso _
-         IsClientIDR1618(winPMC) OrElse _
+         CustomCondition("IsClientIDR1618", New CustomPricingConditionParam(winPMC, m_iPriceBookID)) OrElse _
          winProps.iSeriesID = 23 AndAlso _
          winProps.QV35_UnitType_ProductBrandingAnswer = "Nuance" Then
          GeneratePriceMods_PB7_R89075(wsProps, winProps, gaProps, winPMC, iUnit)

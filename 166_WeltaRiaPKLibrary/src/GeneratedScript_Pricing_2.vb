@@ -19,34 +19,34 @@ Partial Public Class GeneratedScript_Pricing
 
             ' If the unit has no "Color / Finish" group at all, every question stays Nothing here
             ' and all of them go through the parent lookup below.
-            Group65_ColorFinish = oWindow.QuestionGroupNC("Color / Finish")
+            Group65_ColorFinish = oWindow.QuestionGroups("Color / Finish")
             If Group65_ColorFinish IsNot Nothing Then
-                Q66_ColorFinish_Paint = Group65_ColorFinish.QuestionNC("Paint")
-                Q67_ColorFinish_PaintColor = Group65_ColorFinish.QuestionNC("Paint Color")
-                Q68_ColorFinish_ScreenColor = Group65_ColorFinish.QuestionNC("Screen Color")
-                Q69_ColorFinish_ExteriorPaintColor = Group65_ColorFinish.QuestionNC("Exterior Paint Color")
-                Q70_ColorFinish_BrickmouldPaintColors = Group65_ColorFinish.QuestionNC("Brickmould Paint Colors")
-                Q71_ColorFinish_InteriorPaintColor = Group65_ColorFinish.QuestionNC("Interior Paint Color")
-                Q72_ColorFinish_ExteriorColor = Group65_ColorFinish.QuestionNC("Exterior Color")
-                Q73_ColorFinish_InteriorColor = Group65_ColorFinish.QuestionNC("Interior Color")
-                Q74_ColorFinish_ExteriorFramePaintColors = Group65_ColorFinish.QuestionNC("Exterior Frame Paint Colors")
-                Q76_ColorFinish_InteriorSlabColor = Group65_ColorFinish.QuestionNC("Interior Slab Color")
-                Q77_ColorFinish_InteriorGlassMouldingPaintColors = Group65_ColorFinish.QuestionNC("Interior Glass Moulding Paint Colors")
-                Q78_ColorFinish_ExteriorSlabStandardColor = Group65_ColorFinish.QuestionNC("Exterior Slab Standard Color")
-                Q79_ColorFinish_ExteriorGlassMouldingPaintColors = Group65_ColorFinish.QuestionNC("Exterior Glass Moulding Paint Colors")
-                Q80_ColorFinish_ExteriorFiberglassSlabPainting = Group65_ColorFinish.QuestionNC("Exterior Fiberglass Slab Painting")
-                Q81_ColorFinish_ExteriorGlassMouldingPainting = Group65_ColorFinish.QuestionNC("Exterior Glass Moulding Painting")
-                Q82_ColorFinish_InteriorFiberglassSlabPainting = Group65_ColorFinish.QuestionNC("Interior Fiberglass Slab Painting")
-                Q83_ColorFinish_InteriorGlassMouldingPainting = Group65_ColorFinish.QuestionNC("Interior Glass Moulding Painting")
-                Q85_ColorFinish_ExteriorPostColor = Group65_ColorFinish.QuestionNC("Exterior Post Color")
-                Q86_ColorFinish_InteriorPostColor = Group65_ColorFinish.QuestionNC("Interior Post Color")
-                Q87_ColorFinish_InteriorFramePaintColors = Group65_ColorFinish.QuestionNC("Interior Frame Paint Colors")
-                Q88_ColorFinish_ExteriorFrameStopperColor = Group65_ColorFinish.QuestionNC("Exterior Frame Stopper Color")
-                Q89_ColorFinish_Stain = Group65_ColorFinish.QuestionNC("Stain")
-                Q92_ColorFinish_Stainingmode = Group65_ColorFinish.QuestionNC("Staining mode")
-                Q93_ColorFinish_StainingKitQuantity = Group65_ColorFinish.QuestionNC("Staining Kit Quantity")
-                Q153_ColorFinish_ExteriorKickPanelColor = Group65_ColorFinish.QuestionNC("Exterior Kick Panel Color")
-                Q154_ColorFinish_InteriorKickPanelColor = Group65_ColorFinish.QuestionNC("Interior Kick Panel Color")
+                Q66_ColorFinish_Paint = Group65_ColorFinish.Questions("Paint")
+                Q67_ColorFinish_PaintColor = Group65_ColorFinish.Questions("Paint Color")
+                Q68_ColorFinish_ScreenColor = Group65_ColorFinish.Questions("Screen Color")
+                Q69_ColorFinish_ExteriorPaintColor = Group65_ColorFinish.Questions("Exterior Paint Color")
+                Q70_ColorFinish_BrickmouldPaintColors = Group65_ColorFinish.Questions("Brickmould Paint Colors")
+                Q71_ColorFinish_InteriorPaintColor = Group65_ColorFinish.Questions("Interior Paint Color")
+                Q72_ColorFinish_ExteriorColor = Group65_ColorFinish.Questions("Exterior Color")
+                Q73_ColorFinish_InteriorColor = Group65_ColorFinish.Questions("Interior Color")
+                Q74_ColorFinish_ExteriorFramePaintColors = Group65_ColorFinish.Questions("Exterior Frame Paint Colors")
+                Q76_ColorFinish_InteriorSlabColor = Group65_ColorFinish.Questions("Interior Slab Color")
+                Q77_ColorFinish_InteriorGlassMouldingPaintColors = Group65_ColorFinish.Questions("Interior Glass Moulding Paint Colors")
+                Q78_ColorFinish_ExteriorSlabStandardColor = Group65_ColorFinish.Questions("Exterior Slab Standard Color")
+                Q79_ColorFinish_ExteriorGlassMouldingPaintColors = Group65_ColorFinish.Questions("Exterior Glass Moulding Paint Colors")
+                Q80_ColorFinish_ExteriorFiberglassSlabPainting = Group65_ColorFinish.Questions("Exterior Fiberglass Slab Painting")
+                Q81_ColorFinish_ExteriorGlassMouldingPainting = Group65_ColorFinish.Questions("Exterior Glass Moulding Painting")
+                Q82_ColorFinish_InteriorFiberglassSlabPainting = Group65_ColorFinish.Questions("Interior Fiberglass Slab Painting")
+                Q83_ColorFinish_InteriorGlassMouldingPainting = Group65_ColorFinish.Questions("Interior Glass Moulding Painting")
+                Q85_ColorFinish_ExteriorPostColor = Group65_ColorFinish.Questions("Exterior Post Color")
+                Q86_ColorFinish_InteriorPostColor = Group65_ColorFinish.Questions("Interior Post Color")
+                Q87_ColorFinish_InteriorFramePaintColors = Group65_ColorFinish.Questions("Interior Frame Paint Colors")
+                Q88_ColorFinish_ExteriorFrameStopperColor = Group65_ColorFinish.Questions("Exterior Frame Stopper Color")
+                Q89_ColorFinish_Stain = Group65_ColorFinish.Questions("Stain")
+                Q92_ColorFinish_Stainingmode = Group65_ColorFinish.Questions("Staining mode")
+                Q93_ColorFinish_StainingKitQuantity = Group65_ColorFinish.Questions("Staining Kit Quantity")
+                Q153_ColorFinish_ExteriorKickPanelColor = Group65_ColorFinish.Questions("Exterior Kick Panel Color")
+                Q154_ColorFinish_InteriorKickPanelColor = Group65_ColorFinish.Questions("Interior Kick Panel Color")
             End If
 
             ' The fallback reaches ParentWindow through FindQuestion. A top-level unit with no
@@ -260,9 +260,9 @@ Partial Public Class GeneratedScript_Pricing
                 Exit Sub
             End If
 
-            Group159_Parts = oWindow.QuestionGroupNC("Parts")
+            Group159_Parts = oWindow.QuestionGroups("Parts")
             If Group159_Parts IsNot Nothing Then
-                Q160_Parts_PartReason = Group159_Parts.QuestionNC("Part Reason")
+                Q160_Parts_PartReason = Group159_Parts.Questions("Part Reason")
             End If
 
             If oWindow.ParentWindow IsNot Nothing Then
@@ -471,9 +471,9 @@ Partial Public Class GeneratedScript_Pricing
                 Exit Sub
             End If
 
-            Group103_DoorPanel = oWindow.QuestionGroupNC("Door Panel")
+            Group103_DoorPanel = oWindow.QuestionGroups("Door Panel")
             If Group103_DoorPanel IsNot Nothing Then
-                Q104_DoorPanel_GlassSize = Group103_DoorPanel.QuestionNC("Glass Size")
+                Q104_DoorPanel_GlassSize = Group103_DoorPanel.Questions("Glass Size")
             End If
 
             If oWindow.ParentWindow IsNot Nothing Then
@@ -498,9 +498,9 @@ Partial Public Class GeneratedScript_Pricing
                 Exit Sub
             End If
 
-            Group105_SidelitePanel = oWindow.QuestionGroupNC("Sidelite Panel")
+            Group105_SidelitePanel = oWindow.QuestionGroups("Sidelite Panel")
             If Group105_SidelitePanel IsNot Nothing Then
-                Q106_SidelitePanel_SideliteGlassSize = Group105_SidelitePanel.QuestionNC("Sidelite Glass Size")
+                Q106_SidelitePanel_SideliteGlassSize = Group105_SidelitePanel.Questions("Sidelite Glass Size")
             End If
 
             If oWindow.ParentWindow IsNot Nothing Then
@@ -525,9 +525,9 @@ Partial Public Class GeneratedScript_Pricing
                 Exit Sub
             End If
 
-            Group157_UnitType = oWindow.QuestionGroupNC("Unit Type")
+            Group157_UnitType = oWindow.QuestionGroups("Unit Type")
             If Group157_UnitType IsNot Nothing Then
-                Q158_UnitType_CommodityDoor = Group157_UnitType.QuestionNC("Commodity Door")
+                Q158_UnitType_CommodityDoor = Group157_UnitType.Questions("Commodity Door")
             End If
 
             If oWindow.ParentWindow IsNot Nothing Then

@@ -117,8 +117,8 @@ Partial Public Class GeneratedScript_Pricing
     End If
     ' Both screen checks are case-insensitive substring matches, so one answer can satisfy both.
     ' This block runs later, so its -211 replaces the earlier -105.
-    If winProps.iBasePType = PT25 AndAlso (Not String.IsNullOrEmpty(winProps.QV35_Screen_ScreenOptionAnswer) AndAlso winProps.QV35_Screen_ScreenOptionAnswer.IndexOf("no", StringComparison.InvariantCultureIgnoreCase) >= 0) AndAlso IsVisible(winProps.Q35_Screen_ScreenOption) OrElse
-    winProps.iBasePType = PT26 AndAlso (Not String.IsNullOrEmpty(winProps.QV35_Screen_ScreenOptionAnswer) AndAlso winProps.QV35_Screen_ScreenOptionAnswer.IndexOf("no", StringComparison.InvariantCultureIgnoreCase) >= 0) AndAlso IsVisible(winProps.Q35_Screen_ScreenOption) OrElse
+    If winProps.iBasePType = ProductTypes.TripleSlidingDoor AndAlso (Not String.IsNullOrEmpty(winProps.QV35_Screen_ScreenOptionAnswer) AndAlso winProps.QV35_Screen_ScreenOptionAnswer.IndexOf("no", StringComparison.InvariantCultureIgnoreCase) >= 0) AndAlso IsVisible(winProps.Q35_Screen_ScreenOption) OrElse
+    winProps.iBasePType = ProductTypes.QuadSlidingDoor AndAlso (Not String.IsNullOrEmpty(winProps.QV35_Screen_ScreenOptionAnswer) AndAlso winProps.QV35_Screen_ScreenOptionAnswer.IndexOf("no", StringComparison.InvariantCultureIgnoreCase) >= 0) AndAlso IsVisible(winProps.Q35_Screen_ScreenOption) OrElse
     False _
         Then
       Dim sglCustomPrice As Single = 0.0

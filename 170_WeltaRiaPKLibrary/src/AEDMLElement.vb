@@ -18,6 +18,9 @@ Public MustInherit Class AEDMLElement
         MyBase.New()
     End Sub
 
+    ''' <summary>The unit indicator the model's drawing shows; drawings of the same name and indicator are shown once.</summary>
+    Public Overridable Property Indicator As String = ""
+
     Public Overridable Property ConnectionPoints As Dictionary(Of String, PointD) Implements IEDMLElement.ConnectionPoints
         Get
             Return oConnectionPoints

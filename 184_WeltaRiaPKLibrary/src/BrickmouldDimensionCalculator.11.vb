@@ -156,7 +156,7 @@ Partial Public Class BrickmouldDimensionCalculator
         End If
 
         Try
-            Dim AttributeTable As Data.DataTable = Nothing
+            Dim AttributeTable As System.Data.DataTable = Nothing
             Dim SCCode As System.Data.DataRow
             Call FillAttributeDataset(CommandString, AttributeTable)
             If Not AttributeTable Is Nothing Then

@@ -13,7 +13,7 @@ Partial Public Class BrickmouldDimensionCalculator 'VSA/General\Paradigm Logic C
     Public Overrides Sub WindowQuestionFiltering(ByVal SourceWindow As AWindow)
         Dim MyParadigmPerformance As ParadigmPerformance
 
-        MyParadigmPerformance = MyBase.CreateStartPerformanceCounter(SourceWindow, "PK210 - WindowQuestionFiltering", "")
+        MyParadigmPerformance = Me.CreateStartPerformanceCounter(SourceWindow, "PK210 - WindowQuestionFiltering", "")
         SetSDICustomClientData(SourceWindow)
         'Set the UnitOperation attribute from the Configuration Operation attribute.
         If Not CSSharedFunctions.IsThisASliderDoor(SourceWindow) Then

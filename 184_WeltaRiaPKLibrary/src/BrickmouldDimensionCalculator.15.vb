@@ -31,7 +31,7 @@ Partial Public Class BrickmouldDimensionCalculator
        Dim QParentFrameExtM As Question = GetQuestion(Parent, qgFRAME, qFRAME__EXTERIOR_FRAME_MATERIAL)
        Dim QParentFrameIntM As Question
        Dim QTransomFrameExtM As Question = GetQuestion(transom, qgFRAME, qFRAME__EXTERIOR_FRAME_MATERIAL)
-       If IsThisAHingeDoor(Parent) AndAlso (GetAnswerBackendName(transom, qgFRAME, qFRAME__TRANSOM_FRAME_MATERIAL).Contains("PVC")) = True Then
+       If CSSharedFunctions.IsThisAHingeDoor(Parent) AndAlso (GetAnswerBackendName(transom, qgFRAME, qFRAME__TRANSOM_FRAME_MATERIAL).Contains("PVC")) = True Then
          'PVC transom on a hinge door keeps its own exterior frame material
        Else
          If Not (QParentFrameExtM Is Nothing) AndAlso Not (QTransomFrameExtM Is Nothing) Then
@@ -68,7 +68,7 @@ Partial Public Class BrickmouldDimensionCalculator
        Parentwindow = Nothing
        ' Uses the first hinge door found. When there is none, no transom is changed.
        For Each sibling In projVar.Windows
-         If (IsThisAHingeDoor(sibling) = True) Then
+         If (CSSharedFunctions.IsThisAHingeDoor(sibling) = True) Then
            Parentwindow = sibling
            Exit For
          End If
@@ -120,7 +120,7 @@ Partial Public Class BrickmouldDimensionCalculator
        ' paint answer, which is only final after this call.
        SetTransomColorCorrespondance_ManagePaint(Parent, transom)
        ' Doors that are neither hinge nor slider get the paint copy only.
-       If IsThisAHingeDoor(Parent) = True Then
+       If CSSharedFunctions.IsThisAHingeDoor(Parent) = True Then
          SetTransomColorCorrespondance_ManageFrame_Hinge(Parent, transom)
        Else
          If IsThisASliderDoor(Parent) = True Then

@@ -347,7 +347,7 @@ Partial Public Class BrickmouldDimensionCalculator
 
                 StrSQL = "SELECT DISTINCT attr2 from Attributes where groupid = " & intGroupID.ToString & strSQLDoorGlassSize
 
-                Dim dtGlazingMethod As Data.DataTable = Nothing
+                Dim dtGlazingMethod As System.Data.DataTable = Nothing
                 FillAttributeDataset(StrSQL, dtGlazingMethod)
 
                 Dim QCurrentAnswers As AnswerList
@@ -440,7 +440,7 @@ Partial Public Class BrickmouldDimensionCalculator
 
             StrSQL = "SELECT DISTINCT attr3 from Attributes where groupid = " & intGroupID.ToString & strSQLDoorGlassSize
 
-            Dim dtGlazingMethod As Data.DataTable = Nothing
+            Dim dtGlazingMethod As System.Data.DataTable = Nothing
             FillAttributeDataset(StrSQL, dtGlazingMethod)
 
             Dim QCurrentAnswers As AnswerList
@@ -545,7 +545,7 @@ Partial Public Class BrickmouldDimensionCalculator
 
                 StrSQL = "SELECT DISTINCT attr3 from Attributes where groupid = " & intGroupID.ToString & strSQLGlazingMethod & strSQLGlazingSizeFilter
 
-                Dim dtGlazingType As Data.DataTable = Nothing
+                Dim dtGlazingType As System.Data.DataTable = Nothing
                 FillAttributeDataset(StrSQL, dtGlazingType)
 
                 Dim QCurrentAnswers As AnswerList
@@ -649,7 +649,7 @@ Partial Public Class BrickmouldDimensionCalculator
 
             StrSQL = "SELECT DISTINCT attrValue from Attributes where groupid = " & intGroupID.ToString & strSQLGlazingMethod & strSQLGlazingSizeFilter
 
-            Dim dtGlazingType As Data.DataTable = Nothing
+            Dim dtGlazingType As System.Data.DataTable = Nothing
             FillAttributeDataset(StrSQL, dtGlazingType)
 
             Dim QCurrentAnswers As AnswerList
@@ -894,7 +894,7 @@ Partial Public Class BrickmouldDimensionCalculator
 
                 StrSQL = "SELECT DISTINCT attrValue from Attributes where groupid = " & intGroupID.ToString & strSQLGlazingMethod & strSQLGlazingSizeFilter & strSQLGlazingTypeFilter
 
-                Dim dtGlazingSizeCurrent As Data.DataTable = Nothing
+                Dim dtGlazingSizeCurrent As System.Data.DataTable = Nothing
                 FillAttributeDataset(StrSQL, dtGlazingSizeCurrent)
 
                 Dim QCurrentAnswers As AnswerList

@@ -121,7 +121,7 @@ Partial Public Class BrickmouldDimensionCalculator ' TransformLogic.vb
                         End If
                     End If
                 ElseIf FunctionName.Contains("HasAltadexDesignColl") Then
-                    Return HasAltadexDesignCollectionSlab(Params.Window.ParentCommon)
+                    Return HasNovatechDesignCollectionSlab(Params.Window.ParentCommon)
                 ElseIf FunctionName.Contains("IsAssociatedWithCommon") Then ' === ADDED FOR BUG 117796
                     Return Not (Params.Window.ParentCommon Is Nothing)
                 ElseIf FunctionName.Contains("IsReadyForQuestionFiltering") Then

@@ -3,14 +3,16 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using System.Collections;
 using System.Data;
+using ZALDETIA;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.DataAccess;
 using System.Drawing;
-using ZALDETIA.BusinessLogic.Kinds;
 using ZALDETIA.ApplicationConfiguration;
+using WeltaRia.UI;
+using Errorhandler = ZALDETIA.Errorhandler;
 
 namespace WeltaRia.RoomConfigurator
 {
+    using Point = System.Drawing.Point;
   public partial class DragDropDrawControl : UserControl
   {
     private bool SystemSettingUI { get; set; }

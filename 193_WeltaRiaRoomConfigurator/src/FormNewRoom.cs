@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Collections;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.RenderControl;
 using DorroTo.PropControl;
 
 
@@ -15,7 +14,7 @@ namespace WeltaRia.RoomConfigurator
 		private ARoom m_oRoom;		
 		private WeltaRia.BusinessLogic.NumericDisplayParameters m_oNumericDisplayParameters;
 		
-		public FormNewRoom(WeltaRia.RoomConfigurator.ARoom oRoom, WeltaRia.BusinessLogic.NumericDisplayParameters NumericDisplayParameters, System.Drawing.Icon appIcon)
+		public FormNewRoom(ARoom oRoom, WeltaRia.BusinessLogic.NumericDisplayParameters NumericDisplayParameters, System.Drawing.Icon appIcon)
 		{
 			//
 			// Required for Windows Form Designer support

@@ -39,7 +39,7 @@ namespace WeltaRia.RoomConfigurator
 		private const string m_cPassword = "<zip-password>";
 
 		private WeltaRia.UI.ProductTreeAndImagesControl productTreeAndImagesControl1;
-		private WeltaRia.RoomConfigurator.ARoom m_oARoom = null;
+		private ARoom m_oARoom = null;
 
 		private ParadigmPlusAppConfig m_oAppConfig;
 		private ApplicationPrefs m_oAppPrefs;

@@ -24,6 +24,28 @@ namespace WeltaRia
             return Name;
         }
 
+        /// <summary>Two values are equal when they are of one class and have one ID (the PK libraries compare them with =).</summary>
+        public static bool operator ==(AEnumeration a, AEnumeration b)
+        {
+            return ReferenceEquals(a, b) || (!ReferenceEquals(a, null) && a.Equals(b));
+        }
+
+        public static bool operator !=(AEnumeration a, AEnumeration b)
+        {
+            return !(a == b);
+        }
+
+        public override bool Equals(object obj)
+        {
+            AEnumeration other = obj as AEnumeration;
+            return other != null && other.GetType() == GetType() && other.Id == Id;
+        }
+
+        public override int GetHashCode()
+        {
+            return Id;
+        }
+
         /// <summary>Gives each value of T that has no name yet the name of the static field that holds it.</summary>
         protected static void SetNamesToMatchFieldNames<T>() where T : AEnumeration
         {

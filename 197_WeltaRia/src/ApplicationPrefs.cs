@@ -48,7 +48,11 @@ namespace WeltaRia
             Unknown, // legacy, should be here but it will be set if the form is enabled for the new feature
             AcceptClose,
             AcceptNew,
-            AcceptCopy
+            AcceptCopy,
+            // Named by the older DEC controls (243).
+            AcceptAndClose = AcceptClose,
+            AcceptAndNew = AcceptNew,
+            AcceptAndCopy = AcceptCopy
         }
 
         Size m_szDEC, m_szWrap;

@@ -83,6 +83,20 @@ namespace WeltaRia
         Vsa = 113,
         abDefaultValue = 114,
         pkSystem = 115,
+        // 059's standard-window filter marks the answers a standard keeps (appended).
+        CatalogDefaultAssignment = 116,
+        // 165's MullControlB names the one at the panel and the program's own checks.
+        Operator = User, Client = Code,
+        // 059's ConfiguratorEDI: the answers an order brings in (appended).
+        EDI = 117,
+        // Named by the older DEC controls (243).
+        Auto = Auto_Answer,
+        // Members the brickmould PK library (008, 184) names (appended).
+        Customer = 118,
+        RULE = 119,
+        // Named by the room configurator (193).
+        Seller = 120,
+        AccessAnswer = 121
     }
 
     public enum AssemblyTypes
@@ -165,6 +179,9 @@ namespace WeltaRia
         CurrentStandard = 20,
         FromPK = 21,
         StartYMop = 22,
+        // Named by the older DEC controls (243).
+        PreMay2017 = 23,
+        Version2015 = 24
     }
 
     public enum CommonLock
@@ -190,6 +207,10 @@ namespace WeltaRia
         Multiple = 28,
         NotAllowed = 29,
         StdSolid_Locked = 30,
+        // Named by the older DEC controls (243).
+        Common = 31,
+        // Members the brickmould PK library (008, 184) names (appended).
+        Commonly_Locked = 32,
     }
 
     public enum CommonLogicValues
@@ -248,6 +269,11 @@ namespace WeltaRia
         Visible_Frame_Only = 2508,
         // Members the PK libraries name (appended).
         Require = 2562,
+        // Members the brickmould PK library (008, 184) names (appended).
+        Primary_Target = 2563,
+        QuestionWasUnansweredButChanged = 2564,
+        Secondary_Target = 2565,
+        eNA = 2566,
     }
 
     public enum CompiledPKDLLTypes
@@ -266,7 +292,11 @@ namespace WeltaRia
         Side1 = Top,
         Lower = Side,
         Side2 = Side,
-        All = Both
+        All = Both,
+        // 165's side-by-side form names the sides a set is added on (appended).
+        Left = 4, Right,
+        // Named by the room configurator (193): no side chosen yet.
+        Unselected = None
     }
     
     public enum DaylightOpeningOffsetType
@@ -348,6 +378,8 @@ namespace WeltaRia
         Exterior,
         Interior,
         Unknown = NotSupported,
+        // Named by the room configurator (193).
+        NotFacing = NotSupported,
         Paired = NotSupported,
         // Members the business logic names (appended).
         Backface = 6,
@@ -387,6 +419,13 @@ namespace WeltaRia
         RightJamb = 5177,
         Straight = 5178,
         Unassigned = 5179,
+        // 165's side-by-side form names the door swings (appended).
+        LeftHandInSwing = 5180, LeftHandOutSwing, RightHandInSwing,
+        // Named by the older DEC controls (243).
+        Neither = 5183,
+        NotApplicable = 5184,
+        // Named by the configurator's screens (132).
+        NoAnswer = 5185
     }
 
     /// <summary>
@@ -473,6 +512,8 @@ namespace WeltaRia
         gbtRadius = 5108,
         gbtRect = 5109,
         gbtVertLine = 5110,
+        // Members the brickmould PK library (008, 184) names (appended).
+        Standard = 5111,
     }
 
     public enum GrilleQuestionType
@@ -842,6 +883,22 @@ namespace WeltaRia
         unitExpansionFactorCD = 260,
         unitExpansionFactorEF = 261,
         unitExpansionFactorFG = 262,
+        // Named by the older DEC controls (243).
+        EntryDim_to_CL = 263,
+        OverallSize = 264,
+        RODim_to_CL = 265,
+        Unknown = 266,
+        // Named by the configurator's screens (132).
+        Area = 267,
+        // 059's ConfiguratorEDI names the kinds of a size it takes from an order (appended).
+        Max = 269,
+        Actual = 270,
+        // Named by the room configurator (193).
+        PanelCountMeasurement = 271,
+        RowCountMeasurement = 272,
+        // The room's wall grid names them so too.
+        Columns = PanelCountMeasurement,
+        Rows = RowCountMeasurement
     }
 
     public enum MirrorMullTypes
@@ -946,6 +1003,8 @@ namespace WeltaRia
         // Members the PK libraries name (appended).
         PS = 2480,
         Stacked = 2481,
+        // Members the PK libraries name (appended): no mull type.
+        X = 2482,
     }
 
     /// <summary>
@@ -997,6 +1056,11 @@ namespace WeltaRia
         BasicMulledWorkflow = 46,
         ChooseMullingOption = 47,
         NewMainMulls = 48,
+        // Named by the older DEC controls (243).
+        AutoCalculate = 49,
+        GroupSpecifies = 50,
+        NewStyle = 51,
+        NoMullsByRoom = 52
     }
 
     public enum NomenclatureRoles
@@ -1016,6 +1080,8 @@ namespace WeltaRia
         // Members the PK libraries name (appended).
         ExclusivePrimary = 22,
         Primary = 23,
+        // Named by the configurator's screens (132).
+        ExactMatch = 24
     }
         
     public enum PKConversionErrorLevels
@@ -1086,6 +1152,10 @@ namespace WeltaRia
         AlwaysHide,
         AlwaysShow,
         HideIfEmpty,
+        // The names the configurator's screens (132) give them.
+        Hide = AlwaysHide,
+        OnlyIfDataIsPresent = HideIfEmpty,
+        Show = AlwaysShow
     }
 
     public enum PerformanceRatingDefinitionVisibility
@@ -1096,6 +1166,10 @@ namespace WeltaRia
         // Members the PK libraries name (appended).
         Abridged = 6,
         Extended = 7,
+        // The names the configurator's screens (132) give them.
+        Hide = Never,
+        Optional = OnValue,
+        Show = Always
     }
 
     public enum PerformanceRatingValueType
@@ -1104,6 +1178,8 @@ namespace WeltaRia
         Text,
         // Members the PK libraries name (appended).
         UserEntered = 4,
+        // Named by the configurator's screens (132).
+        Picture = 5
     }
     
     public enum PricingVariableDimensions
@@ -1251,6 +1327,18 @@ namespace WeltaRia
         NotApplicable = NotSpecified, AnyType = NotSpecified,
         // Members the PK libraries name (appended).
         TSW_MSW_MH = 2787,
+        // Members the brickmould PK library (008, 184) names (appended).
+        AllInOne = 2788,
+        Frenchdouble = 2789,
+        MultiToMulti = 2790,
+        MultiToOne = 2791,
+        PDP_CONFIG_WITH_SIDELITE = 2792,
+        PDP_CONFIG_WITH_TRANSOM = 2793,
+        PicturN = 2794,
+        SingleDoorWithSidelites = 2795,
+        Slider_4bar = 2796,
+        StackerOpensLeft = 2797,
+        VentN = 2798,
     }
 
     /// <summary>
@@ -2541,6 +2629,152 @@ namespace WeltaRia
         Y_Door = 9386,
         across_active_leaf = 9387,
         across_inactive_leaf = 9388,
+        // Members the brickmould PK library (008, 184) names (appended).
+        ALLGLASSDOOR = 9389,
+        AmSteel = 9390,
+        AtticDoor = 9391,
+        AtticWindows = 9392,
+        BalcaChassis = 9393,
+        BasementDoor = 9394,
+        BathroomMedicineCabinet = 9395,
+        BayUnit = 9396,
+        BifoldFrenchPatioDoor = 9397,
+        BifoldPatioDoor = 9398,
+        BowUnit = 9399,
+        Check_Rail_PTO = 9400,
+        ChildProof = 9401,
+        ClassicCombination = 9402,
+        ClassicSteel = 9403,
+        ConstrLumberSet = 9404,
+        CottageDoor = 9405,
+        DBRIGHTSWINGALLGLASSDOOR = 9406,
+        DS_SDL = 9407,
+        DirectSetSideliteUnit = 9408,
+        DoorEntry = 9409,
+        DoorWindow = 9410,
+        DoubleHungFrenchDoor = 9411,
+        DoublePanel = 9412,
+        DoublePanelESQ = 9413,
+        EMERGENCYEXITDOUBLEEGRESS = 9414,
+        EldoradoDoubleMullion = 9415,
+        EldoradoPicture = 9416,
+        EldoradoSashWindow = 9417,
+        EldoradoScreen = 9418,
+        EldoradoSingleHung = 9419,
+        EldoradoStacker = 9420,
+        EldoradoVent = 9421,
+        Entrance_Door = 9422,
+        EntryDoorSidelites = 9423,
+        EntrySidelite = 9424,
+        EstarNoMat = 9425,
+        EuroRadiusSingleDr = 9426,
+        EuroSquareSingleDr = 9427,
+        FDS_Entryway_Door = 9428,
+        FDS_Passage_Door = 9429,
+        FGDoor = 9430,
+        FGSidelite = 9431,
+        FSLXDoor = 9432,
+        FSMTDBargeDoor = 9433,
+        Fiberglass = 9434,
+        FiberglassA40 = 9435,
+        FireMonogram = 9436,
+        FlushPanelPatioDoor = 9437,
+        Flush_Full_Flush = 9438,
+        Flush_Full_Flush_PTO = 9439,
+        FourLite = 9440,
+        FourLiteWithoutGrids = 9441,
+        FourSash = 9442,
+        FrenchInswingDoor = 9443,
+        FrenchOutswingDoor = 9444,
+        GardenWindows = 9445,
+        GlassBlock = 9446,
+        HSBIFOLDDOOR = 9447,
+        HighCarbonSteel = 9448,
+        HorizontalSeamlessUnit = 9449,
+        InSwing_French_Door = 9450,
+        InView_Single_Panel = 9451,
+        LOUVERED_DOOR = 9452,
+        Lambrequin = 9453,
+        MULTIPOCKET_DOOR = 9454,
+        Medium_Stile = 9455,
+        Medium_Stile_PTO = 9456,
+        MtlUtilityFiberglass = 9457,
+        MtlUtilitySteel = 9458,
+        MultiDoor = 9459,
+        MultiDoor2JambBoxBySidelite = 9460,
+        MultiDoor30MitredPentagon = 9461,
+        MultiDoor30MitredPentagon2JambBox = 9462,
+        MultiDoor30MitredPentagonJambBox = 9463,
+        MultiDoor3JambBox = 9464,
+        MultiDoor3JambBoxBySidelite = 9465,
+        MultiDoor45MitredSquareJambBox = 9466,
+        MultiDoor4JambBoxBySidelite = 9467,
+        PGDG = 9468,
+        PGSH = 9469,
+        PTO_SIDELITE = 9470,
+        PTO_Window = 9471,
+        PanelSets = 9472,
+        PanelTransom = 9473,
+        Passage_Door = 9474,
+        PatioDoorVinyl = 9475,
+        PatioSwingPair = 9476,
+        PlatinumFiberglass = 9477,
+        PolyMarine = 9478,
+        QuadESQ = 9479,
+        SDLT = 9480,
+        SGD1Slider = 9481,
+        SINGLEPOCKET_DOOR = 9482,
+        SLIDERSASHSASHSIDESIDE = 9483,
+        SWINGLEFTRIGHT = 9484,
+        SatinGlideFiberglass = 9485,
+        SatinGlideSteel = 9486,
+        SemiOperationalSidelite = 9487,
+        ServicePart = 9488,
+        Sideone = 9489,
+        SignatureSteel = 9490,
+        SignatureSteelDD = 9491,
+        SignatureSteelESQ = 9492,
+        SignatureSteelSD = 9493,
+        SignatureSteelSEC = 9494,
+        SillSidelite = 9495,
+        SingleArchedDoor = 9496,
+        SlidingFrenchDoor = 9497,
+        Sliding_System_Sash = 9498,
+        SpecialDoor = 9499,
+        StandardSGP = 9500,
+        SunroomSlider = 9501,
+        ThreeLite = 9502,
+        ThreeLiteWithoutGrids = 9503,
+        ThreeSash = 9504,
+        TransomSidelite = 9505,
+        TripleDoor = 9506,
+        TriplePanel = 9507,
+        TriplePanelESQ = 9508,
+        TriplePanelSlider = 9509,
+        TripleSliderEndLeft = 9510,
+        TripleSliderEndRight = 9511,
+        TwoLiteWithoutGrids = 9512,
+        TwoSash = 9513,
+        Unit = 9514,
+        Unreinforced_Egress = 9515,
+        Unreinforced_Egress_PTO = 9516,
+        UtilityFiberglass = 9517,
+        WaveRStacker = 9518,
+        WaveRWindow = 9519,
+        WoodPatioSlidingDoor = 9520,
+        vsaDoubleEntryDoor = 9521,
+        vsaDoubleFrenchDoor = 9522,
+        vsaDoubleROPatioDoor = 9523,
+        vsaEntryDoor = 9524,
+        vsaEntryDoorSlab = 9525,
+        vsaFrenchDoor = 9526,
+        vsaPatioDoor = 9527,
+        vsaROFrenchDoor = 9528,
+        vsaROPatioDoor = 9529,
+        vsaSideliteSlab = 9530,
+        vsaSingleSlider = 9531,
+        vsaSlidingPatio = 9532,
+        vsaUnitWithOperableBottomSash = 9533,
     }
     
     /// <summary>
@@ -2663,6 +2897,8 @@ namespace WeltaRia
         None = 5124, ctDimension, ctFormula, ctChoices, ctString,
         // More members the grille patterns name (appended).
         SingleSelectCombo = 6000, SingleSelectRadio,
+        // 059's AnswersHaveValidImage names the dimension questions.
+        Dimensions = Dimension,
         // Members the PK libraries name (appended).
         BasicTextBox = 6175,
         Bullet = 6176,
@@ -2721,6 +2957,34 @@ namespace WeltaRia
         Text_Box = 6427,
         TrueFloat = 6428,
         TrueString = 6429,
+        // 165's property panels name them (appended).
+        Question = 6430, Enumeration, ExtendedAnswerValue,
+        // Named by the older DEC controls (243).
+        FixedPoint = 6433,
+        Calculation = 6434,
+        Image = 6435,
+        RelatedString = 6436,
+        Rule = 6437,
+        Select = 6438,
+        SubQList = 6439,
+        // Named by the configurator's screens (132).
+        FreeEntry = 6440,
+        ManyChoice = 6441,
+        Single = 6442,
+        // Members the brickmould PK library (008, 184) names (appended).
+        DimensionBox = 6443,
+        DropDownStyle = 6444,
+        KeyAnswerGroup = 6445,
+        ModularSingleAnswerList = 6446,
+        MultipleChoiceSingleAnswerList = 6447,
+        Multiplier = 6448,
+        SmartNumber = 6449,
+        // Named by the room configurator (193).
+        LookupValue = 6450,
+        ValueListNonEditable = 6451,
+        ListTrueFalse = 6452,
+        ListExtended = 6453,
+        Dependent = 6454
     }
 
     public enum QuickCodeTypes
@@ -2942,7 +3206,8 @@ namespace WeltaRia
         TipToTipLayer = 14,
         Panel = 15,
         Insert = 16,
-        Normal, None,
+        // a unit that is no sub-unit: one value under both names the parts use
+        None = 18, Normal = None,
         SubUnit,
         Unknown = NotSpecified,
         // Members the business logic names (appended).
@@ -3077,6 +3342,8 @@ namespace WeltaRia
         // Members the PK libraries name (appended).
         Generic = 2796,
         GroupUnit = 2797,
+        // Named by the configurator's screens (132).
+        StandardRough = 2798
     }
 
     /// <summary>
@@ -3094,7 +3361,9 @@ namespace WeltaRia
         Stacked = 5,
         StackedLevel = 6,
         Unit = 7,
-        UnitLevel = 8
+        UnitLevel = 8,
+        // Named by the configurator's screens (132).
+        Nomenclature = 9
     }
 
     /// <summary>
@@ -3196,7 +3465,48 @@ namespace WeltaRia
         Unknown = 116,
         X = 117,
         Yes = 118,
+        // Named by the older DEC controls (243).
+        FOLeftOnly = 119,
+        FORightOnly = 120,
+        FrameOut = 121,
+        IWM = 122,
+        JumbAlignLeftOnly = 123,
+        JumbAlignRightOnly = 124,
+        Loose = 125,
+        PWM = 126,
+        ROLocked = 127,
+        ReflectiveGlass = 128,
+        RemoveOpening = 129,
+        RemoveOpeningReal = 130,
+        Rough = 131,
+        SCR = 132,
+        Slight = 133,
+        Theoretical = 134,
+        Vinyl = 135,
+        WallMeasuresRO = 136,
+        Warehouse = 137,
+        // Named by the configurator's screens (132).
+        AluminumShimMullGt0 = 138,
+        FrameSetAdvancedMfg = 139,
+        FrameSetCheckTTOnly = 140,
+        FrameSetFamilyManufactured = 141,
+        FrameSetFamilyManufacturedTTOnly = 142,
+        InsertSet = 143,
+        ManufacturerRO = 144,
+        MediumMullGt0 = 145,
+        NailingFlangeMullGt0 = 146,
+        ThinMullGt0 = 147
     }
 
 
+}
+
+namespace WeltaRia.BusinessLogic
+{
+    /// <summary>What a dimension measures (243's window group control places measurements at fixed positions).</summary>
+    public enum Attributes
+    {
+        None,
+        Measurement
+    }
 }

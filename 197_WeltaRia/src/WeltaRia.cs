@@ -340,6 +340,8 @@ namespace WeltaRia
         public string Attr2 { get; private set; }
         public string Attr3 { get; private set; }
         public string AttrValue { get; private set; }
+        /// <summary>Whether the record is marked deleted; the data layer reads live records only.</summary>
+        public bool Deleted { get; private set; }
     }
 
     public class ConfigNameValue : MarshalByRefObject
@@ -542,6 +544,10 @@ namespace WeltaRia
         private bool m_bInconCheckLocked;
         private string m_sPreferredAnswer;
         private string m_sPreferredAnswerValue;
+
+        /// <summary>What the dimension measures, and for a measurement its fixed position (zero-based) in the panel (243's window group control).</summary>
+        public WeltaRia.BusinessLogic.Attributes Attribute { get; set; }
+        public int FixedPositionNumber { get; set; }
 
         /// <summary>
         /// AlwaysDisplay common logic shows the dimension even when Visible is false.

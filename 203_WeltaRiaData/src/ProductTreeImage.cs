@@ -102,6 +102,8 @@ namespace WeltaRia.Data
 	    Nomenclature = 14,
 	    ProductImage = 15,
 	    Question = 16,
-	    WebToken = 17
+	    WebToken = 17,
+	// Named by the configurator's screens (132).
+	LegacyImageStreamBlob = 18
 	}
 }

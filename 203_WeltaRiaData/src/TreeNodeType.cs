@@ -64,7 +64,9 @@ namespace WeltaRia.Data
 	    RootGroup = 33,
 	    SeriesFamilyNode = 34,
 	    Solution = 35,
-	    VirtualRoot = 36
+	    VirtualRoot = 36,
+	// Named by the configurator's screens (132).
+	FilterMyFavorite = 37
 	}
 
 }

@@ -23,8 +23,11 @@ Public Class GrooveAdornerCalculationSpecifications
     Public Property RightDivisionSizeOffset As Double
     Public Property DrawGrooveToOffset As Double
 
-    ''' <summary>The most grooves a panel takes, whatever the count or spacing asks.</summary>
-    Public ReadOnly Property MaximumSupportedGrooveCount As Integer = 1000
+    ''' <summary>The most grooves a panel takes, whatever the count or spacing asks (the filtering sets it from the
+    ''' largest answer of the groove count question).</summary>
+    Public Property MaximumSupportedGrooveCount As Integer = 1000
+    ''' <summary>The answer of the groove type question the grooves were drawn for (set by the filtering).</summary>
+    Public Property GrooveTypeAnswerName As String
 
     ''' <summary>The most grooves the minimum distance leaves room for (set by GrooveAdorner).</summary>
     Friend m_MaximumGrooveCount As Integer = Integer.MaxValue
@@ -61,6 +64,8 @@ Public Class GrooveAdornerCalculationSpecifications
         LeftDivisionSizeOffset = source.LeftDivisionSizeOffset
         RightDivisionSizeOffset = source.RightDivisionSizeOffset
         DrawGrooveToOffset = source.DrawGrooveToOffset
+        MaximumSupportedGrooveCount = source.MaximumSupportedGrooveCount
+        GrooveTypeAnswerName = source.GrooveTypeAnswerName
     End Sub
 End Class
 

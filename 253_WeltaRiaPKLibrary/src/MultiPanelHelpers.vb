@@ -184,6 +184,7 @@ Public Class MultiPanelHelpers
 		EqualPanel
 	    ' Members the PK libraries name (appended).
 	    GlassWidth = 5
+	    PanelWidth = EqualPanel
 	End Enum
 
 	Public Enum PocketLocations

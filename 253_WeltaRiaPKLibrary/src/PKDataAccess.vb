@@ -293,6 +293,15 @@ Public Class PKDataAccess
             End With
         End Sub
 
+        ''' <summary>
+        ''' A record no criterion narrows: Attr1 and Attr2 both hold the wildcard "-" (as the client grouping's "-").
+        ''' </summary>
+        Public ReadOnly Property Invariant As Boolean
+            Get
+                Return Attr1 = "-" AndAlso Attr2 = "-"
+            End Get
+        End Property
+
         Public Overrides Function ToString() As String
             ' GroupID 40 with Attr1 "-", Attr2 "S:*", empty Attr3 and value "5" prints
             ' "A1=-|A2=S:*|A3=|AV=5|ID=40".

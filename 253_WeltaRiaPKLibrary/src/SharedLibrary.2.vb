@@ -160,6 +160,27 @@ Partial Public Class SharedLibrary
     End Function
 
 
+    ''' <summary>The dimension line gap of the windows' overall box (the drawing logic's form of the call).</summary>
+    Public Shared Function GetDimensionLineGapValue(ByVal Windows As WindowList) As Single
+        Return GetDimensionLineGapValue(Windows, New PointF, New PointF)
+    End Function
+
+    ''' <summary>The dimension line gap of the windows' overall box, handing back its lowest and highest corners.</summary>
+    Public Shared Function GetDimensionLineGapValue(ByVal Windows As WindowList, ByRef UpperLeft As PointF, ByRef LowerRight As PointF) As Single
+        Dim fStartX As Single = 0, fStartY As Single = 0, fEndX As Single = 0, fEndY As Single = 0
+        For i As Integer = 0 To Windows.Count - 1
+            Dim oWindow As AWindow = Windows(i)
+            fStartX = If(i = 0, oWindow.StartX, Math.Min(fStartX, oWindow.StartX))
+            fStartY = If(i = 0, oWindow.StartY, Math.Min(fStartY, oWindow.StartY))
+            fEndX = If(i = 0, oWindow.StartX + oWindow.Width, Math.Max(fEndX, oWindow.StartX + oWindow.Width))
+            fEndY = If(i = 0, oWindow.StartY + oWindow.Height, Math.Max(fEndY, oWindow.StartY + oWindow.Height))
+        Next
+        Dim gapValue As Single = GetDimensionLineGapValue(fStartX, fStartY, fEndX, fEndY)
+        UpperLeft = New PointF(fStartX, fStartY)
+        LowerRight = New PointF(fEndX, fEndY)
+        Return gapValue
+    End Function
+
     Public Shared Function GetDimensionLineGapValue(ByRef fOAStartX As Single, ByRef fOAStartY As Single, ByRef fOAEndX As Single, ByRef fOAEndY As Single) As Single
         Dim gapValue As Single = 0
         Dim fOAWidth As Single

@@ -479,7 +479,7 @@ Partial Public Class SharedLibrary
     ''' <param name="SyncLevel">The <see cref="ADPSyncLevels" /> portion of the sync setting being checked.</param>
     ''' <returns>True/False</returns>
     ''' <remarks></remarks>
-    Public Shared Function IsWindowADPSynced(ByVal SourceWindow As AWindow, ByVal SyncLevel As ADPSyncLevels) As Boolean
+    Public Shared Function IsWindowADPSynced(ByVal SourceWindow As AWindow, Optional ByVal SyncLevel As ADPSyncLevels = ADPSyncLevels.NotSpecified) As Boolean
         ' SourceWindow must not be Nothing. An ADP that is not an AAdvacnedDrawingParametric
         ' becomes Nothing through TryCast and counts as not synced.
         Return IsADPSynced(TryCast(SourceWindow.ADP, AAdvacnedDrawingParametric), SyncLevel)
@@ -492,7 +492,7 @@ Partial Public Class SharedLibrary
     ''' <param name="SyncLevel">The <see cref="ADPSyncLevels" /> portion of the sync setting being checked.</param>
     ''' <returns>True/False</returns>
     ''' <remarks></remarks>
-    Public Shared Function IsWindowsetADPSynced(ByVal SourceWindowset As AWindowset, ByVal SyncLevel As ADPSyncLevels) As Boolean
+    Public Shared Function IsWindowsetADPSynced(ByVal SourceWindowset As AWindowset, Optional ByVal SyncLevel As ADPSyncLevels = ADPSyncLevels.NotSpecified) As Boolean
         Return IsADPSynced(TryCast(SourceWindowset.ADP, AAdvacnedDrawingParametric), SyncLevel)
     End Function
 
@@ -503,7 +503,7 @@ Partial Public Class SharedLibrary
     ''' <param name="SyncLevel">The <see cref="ADPSyncLevels" /> portion of the sync setting being checked.</param>
     ''' <returns>True/False</returns>
     ''' <remarks></remarks>
-    Public Shared Function IsWindowGroupADPSynced(ByVal SourceWindowGroup As AWindowGroup, ByVal SyncLevel As ADPSyncLevels) As Boolean
+    Public Shared Function IsWindowGroupADPSynced(ByVal SourceWindowGroup As AWindowGroup, Optional ByVal SyncLevel As ADPSyncLevels = ADPSyncLevels.NotSpecified) As Boolean
         Return IsADPSynced(TryCast(SourceWindowGroup.ADP, AAdvacnedDrawingParametric), SyncLevel)
     End Function
 
@@ -514,7 +514,7 @@ Partial Public Class SharedLibrary
     ''' <param name="SyncLevel">The <see cref="ADPSyncLevels" /> portion of the sync setting being checked.</param>
     ''' <returns>True/False</returns>
     ''' <remarks></remarks>
-    Public Shared Function IsMullADPSynced(ByVal SourceMull As Mull, ByVal SyncLevel As ADPSyncLevels) As Boolean
+    Public Shared Function IsMullADPSynced(ByVal SourceMull As Mull, Optional ByVal SyncLevel As ADPSyncLevels = ADPSyncLevels.NotSpecified) As Boolean
         Return IsADPSynced(TryCast(SourceMull.ADP, AAdvacnedDrawingParametric), SyncLevel)
     End Function
 

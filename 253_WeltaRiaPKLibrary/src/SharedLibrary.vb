@@ -44,7 +44,7 @@ Partial Public Class SharedLibrary
     ''' <summary>
     ''' Builds the entry with context "Window" and a unit name taken from the window tree.
     ''' </summary>
-    Public Shared Sub AddQAScriptHistory(ByVal ruleID As Integer?, ByVal QuestionGroup As String, ByVal Question As String, ByVal Answer As String, ByVal Action As QAHistoryActions, ByVal Value As String, ByVal context As AWindow)
+    Public Shared Sub AddQAScriptHistory(Optional ByVal ruleID As Integer? = Nothing, Optional ByVal QuestionGroup As String = Nothing, Optional ByVal Question As String = Nothing, Optional ByVal Answer As String = Nothing, Optional ByVal Action As QAHistoryActions = QAHistoryActions.InitialSet, Optional ByVal Value As String = Nothing, Optional ByVal context As AWindow = Nothing)
         If (Not context Is Nothing) Then
             If context.ParadigmPlusAppConfig.CanViewQAScriptHistory Then
                 Dim UnitName As String = SharedLibrary.GetQAScriptHistoryUnitName(context)
@@ -133,7 +133,7 @@ Partial Public Class SharedLibrary
         End If
     End Sub
 
-    Public Shared Sub AddQAScriptHistory(ByVal ruleID As Integer?, ByVal QuestionGroup As String, ByVal Question As String, ByVal Answer As String, ByVal Action As QAHistoryActions, ByVal Value As String, ByVal context As MIREVELWrapping)
+    Public Shared Sub AddQAScriptHistory(Optional ByVal ruleID As Integer? = Nothing, Optional ByVal QuestionGroup As String = Nothing, Optional ByVal Question As String = Nothing, Optional ByVal Answer As String = Nothing, Optional ByVal Action As QAHistoryActions = QAHistoryActions.InitialSet, Optional ByVal Value As String = Nothing, Optional ByVal context As MIREVELWrapping = Nothing)
         If (Not context Is Nothing) Then
             If context.ParadigmPlusAppConfigTyped.CanViewQAScriptHistory Then
                 Dim UnitName As String = SharedLibrary.GetQAScriptHistoryUnitName(context)

@@ -66,6 +66,16 @@ Public Class WindowGroupADPGroupManager
   End Property
 
   ''' <summary>
+  ''' The wrapper ADP that sizes a group: the one under TargetWrapperADPKey of the group's manager; Nothing when the
+  ''' group's ADP is no manager or holds no ADP under that key.
+  ''' </summary>
+  Public Shared Function GetTargetADP(ByVal WindowGroupADP As Object) As AAdvacnedDrawingParametric
+    Dim manager = TryCast(WindowGroupADP, WindowGroupADPGroupManager)
+    If manager Is Nothing OrElse Not manager.WrapperADPs.ContainsKey(manager.TargetWrapperADPKey) Then Return Nothing
+    Return manager.WrapperADPs(manager.TargetWrapperADPKey)
+  End Function
+
+  ''' <summary>
   ''' Reset the various maps for linking Dimensions and Others with the ADPGroupManager
   ''' </summary>
   ''' <remarks></remarks>

@@ -1,9 +1,4 @@
 using System.Windows.Forms;
-using ZALDETIA.FormControl;
-using ZALDETIA.ModelNavigatorApplication;
-using ZALDETIA.QueryEngine;
-using ZALDETIA.Services;
-using CGA.Search;
 using System.CodeDom;
 using System.Drawing;
 

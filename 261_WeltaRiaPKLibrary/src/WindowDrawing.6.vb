@@ -24,7 +24,7 @@ Partial Public Class WindowDrawing
         ' When no operation question exists, sOperation stays empty, so the multi-lite cases
         ' below fall through to the base class and a warning is logged.
         If Not IsNothing(qstOperation) Then
-            sOperation = SharedLibrary.GetCurrentAnswersName(qstOperation)
+            sOperation = SharedLibrary.QnAHelpers.GetCurrentAnswersName(qstOperation, SharedLibrary.NameTypes.BackendName)
         Else
             sOperation = ""
         End If

@@ -313,7 +313,7 @@ Partial Public Class WindowDrawing
                 End If
 
                 'added the slab "Demo Door" notification
-                Dim slabQuestionObj As Question = SourceWindow.QuestionGroups(qgUNITTYPE).Questions.GetItemByBackEndName("Demo Door")
+                Dim slabQuestionObj As Question = SourceWindow.QuestionGroups(qgUNITTYPE).Questions("Demo Door")
                 ' The match is case-insensitive and by substring, so any answer containing "yes"
                 ' adds the Demo text.
                 If Not slabQuestionObj Is Nothing AndAlso slabQuestionObj.CurrentAnswerBackendName.ToUpper().Contains("YES") Then

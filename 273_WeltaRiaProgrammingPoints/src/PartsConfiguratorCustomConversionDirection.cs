@@ -14,6 +14,8 @@ namespace WeltaRia.ProgrammingPoints
         /// <summary>
         /// Convert from custom specifications
         /// </summary>
-        FromLineToPart
+        FromLineToPart,
+        // Members the configurator's screens name (appended).
+        PartConfiguratorPartToLineItem = 2
     }
 }

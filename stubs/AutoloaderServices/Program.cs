@@ -13,8 +13,8 @@
 // as those calls return them; installs.xml: the applications to install; a file named "throttled": downloads are
 // throttled; a file named "updating": the server is being updated and allows no downloads. The server keeps no local
 // database password. The reporting database (a client's "\Reporting.mdb", zipped): Reporting.db3 and reporting.txt (its
-// password), made here on the first request from Reporting.sql beside this program, its version that of
-// reportingversion.txt. records.log: what the client reports of its runs, and eula.txt:
+// password), made here on the first request from Reporting.sql and the layouts (*.rpx) beside this program, its version
+// that of reportingversion.txt. records.log: what the client reports of its runs, and eula.txt:
 // the licence agreement version each user accepted, written here.
 // Each request is logged to stdout; a method it does not serve gets a SOAP fault.
 using System;
@@ -157,6 +157,7 @@ namespace AutoloaderServices
         static Program()
         {
             AddSyncHandlers();
+            AddServerJobHandlers();
             // The database updates the server offers, as the XML each of these returns.
             foreach (string sMethod in new[] { "CheckDatabaseUpdate", "CheckBrandedDatabaseUpdate", "CheckSqlToAccessUpdate2" })
                 Handlers.Add(sMethod, a => new object[] { "Success", "ReturnXML", ServerData(sMethod + ".xml", "<DatabaseTables />") });

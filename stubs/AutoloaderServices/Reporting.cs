@@ -19,8 +19,9 @@ namespace AutoloaderServices
         }
 
         /// <summary>
-        /// The zip of the reporting database, made once: Reporting.db3 from Reporting.sql, encrypted with the reporting
-        /// password, at the version of reportingversion.txt.
+        /// The zip of the reporting database, made once: Reporting.db3 from Reporting.sql and the report layouts beside this
+        /// program (NAME.rpx, the layout of the report of that name), encrypted with the reporting password, at the version
+        /// of reportingversion.txt.
         /// </summary>
         private static string ReportingDatabase()
         {
@@ -36,6 +37,15 @@ namespace AutoloaderServices
                 {
                     oCommand.CommandText = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Reporting.sql"));
                     oCommand.ExecuteNonQuery();
+                    oCommand.CommandText = "UPDATE Reports SET XMLDefinition = @layout WHERE Name = @name";
+                    foreach (string sLayout in Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory, "*.rpx"))
+                    {
+                        oCommand.Parameters.Clear();
+                        oCommand.Parameters.AddWithValue("@layout", File.ReadAllText(sLayout));
+                        oCommand.Parameters.AddWithValue("@name", Path.GetFileNameWithoutExtension(sLayout));
+                        oCommand.ExecuteNonQuery();
+                    }
+                    oCommand.Parameters.Clear();
                     oCommand.CommandText = "INSERT INTO DatabaseVersion (CurrentVersion) VALUES (@version)";
                     oCommand.Parameters.AddWithValue("@version", int.Parse(ServerData("reportingversion.txt", "0").Trim()));
                     oCommand.ExecuteNonQuery();

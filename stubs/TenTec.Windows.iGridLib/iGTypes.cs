@@ -174,6 +174,8 @@ namespace TenTec.Windows.iGridLib
     }
     public class iGAfterCommitEditEventArgs : iGCellEventArgs { public iGAfterCommitEditEventArgs(int r, int c) : base(r, c) { } }
     public class iGCellMouseEnterLeaveEventArgs : iGCellEventArgs { public iGCellMouseEnterLeaveEventArgs(int r, int c) : base(r, c) { } }
+    public class iGColHdrMouseEnterLeaveEventArgs : EventArgs { public iGColHdrMouseEnterLeaveEventArgs(int colIndex) { ColIndex = colIndex; } public int ColIndex { get; } }
+    public delegate void iGColHdrMouseEnterLeaveEventHandler(object sender, iGColHdrMouseEnterLeaveEventArgs e);
     public class iGCellMouseMoveEventArgs : iGCellEventArgs { public iGCellMouseMoveEventArgs(int r, int c) : base(r, c) { } }
     public delegate void iGCellMouseMoveEventHandler(object sender, iGCellMouseMoveEventArgs e);
     public class iGCellDoubleClickEventArgs : iGCellEventArgs { public iGCellDoubleClickEventArgs(int r, int c) : base(r, c) { } }
@@ -298,7 +300,7 @@ namespace TenTec.Windows.iGridLib
         public int RowIndex { get; }
     }
     /// <summary>The grid actions PerformAction runs.</summary>
-    public enum iGActions { ClearRowsSelection, ClearCellsSelection }
+    public enum iGActions { ClearRowsSelection, ClearCellsSelection, SelectNone, MarkNone }
     public delegate void iGRequestEditEventHandler(object sender, iGRequestEditEventArgs e);
     public delegate void iGTextBoxTextChangedEventHandler(object sender, iGTextBoxTextChangedEventArgs e);
     public delegate void iGTextBoxFilterCharEventHandler(object sender, iGTextBoxFilterCharEventArgs e);

@@ -94,6 +94,8 @@ namespace TenTec.Windows.iGridLib
         public iGHeader Header { get; }
         public event iGAfterCommitEditEventHandler AfterCommitEdit;
         public event iGCellMouseEnterLeaveEventHandler CellMouseEnter;
+        public event iGColHdrMouseEnterLeaveEventHandler ColHdrMouseEnter;
+        public event iGColHdrMouseEnterLeaveEventHandler ColHdrMouseLeave;
         public event iGCellMouseMoveEventHandler CellMouseMove;
         public event iGCellDoubleClickEventHandler CellDoubleClick;
         public event iGCellClickEventHandler CellClick;
@@ -257,6 +259,7 @@ namespace TenTec.Windows.iGridLib
         public int Order { get; set; }
         public string Key { get; set; }
         public object Text { get; set; }
+        public object Tag { get; set; }
         public int Index { get; internal set; }
         public bool AllowMoving { get; set; } = true;
         public iGSortType SortType { get; set; }
@@ -434,7 +437,7 @@ namespace TenTec.Windows.iGridLib
             return cell;
         }
 
-        internal iGrid Grid { get { return m_oGrid; } }
+        public iGrid Grid { get { return m_oGrid; } }
     }
 
     public class iGRowCellCollection : IEnumerable<iGCell>
@@ -593,6 +596,9 @@ namespace TenTec.Windows.iGridLib
         public int ColIndex { get { return m_oCol == null ? -1 : m_oCol.Index; } }
         public string ColKey { get { return m_oCol == null ? null : m_oCol.Key; } }
         public object Value { get; set; }
+        /// <summary>The cell's own images (ImageIndex picks one) and where it is drawn.</summary>
+        public ImageList ImageList { get; set; }
+        public iGContentAlignment ImageAlign { get; set; }
         public string FormatString { get; set; }
         public int ImageIndex { get; set; } = -1;
         public Color ForeColor { get; set; }
@@ -699,11 +705,17 @@ namespace TenTec.Windows.iGridLib
         public int IndexOf(int colIndex) { return m_oItems.FindIndex(i => i.ColIndex == colIndex); }
         public void Clear() { m_oItems.Clear(); }
     }
-    public class iGColCellCollection
+    public class iGColCellCollection : System.Collections.IEnumerable
     {
         private readonly iGCol m_oCol;
         internal iGColCellCollection(iGCol col) { m_oCol = col; }
         public iGCell this[int rowIndex] { get { return m_oCol.Grid.Rows[rowIndex].Cells[m_oCol.Index]; } }
         public int Count { get { return m_oCol.Grid.Rows.Count; } }
+        /// <summary>The column's cells, row by row.</summary>
+        public System.Collections.IEnumerator GetEnumerator()
+        {
+            for (int i = 0; i < Count; i++)
+                yield return this[i];
+        }
     }
 }

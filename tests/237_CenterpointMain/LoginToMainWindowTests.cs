@@ -21,7 +21,7 @@ namespace Suite.Tests
             Directory.CreateDirectory(folder);
             foreach (string file in Directory.GetFiles(built))
             {
-                if (file.EndsWith(".dll") || file.EndsWith(".exe") || file.EndsWith(".so") || file.EndsWith(".enc") || file.EndsWith(".sql"))
+                if (file.EndsWith(".dll") || file.EndsWith(".exe") || file.EndsWith(".so") || file.EndsWith(".enc") || file.EndsWith(".sql") || file.EndsWith(".rpx"))
                     File.Copy(file, Path.Combine(folder, Path.GetFileName(file)));
             }
             string serverFolder = Path.Combine(folder, "server");
@@ -131,10 +131,14 @@ namespace Suite.Tests
             try
             {
                 Install(folder, address, Refused());
-                Assert.True(IsDisabled(folder));
+                Assert.True(Application(folder).ApplicationDisabled);
                 Assert.True(StartAndWaitForWindow(folder, "dealer s3cret runcenterpoint", WeltaRia.CenterpointResources.Strings.StartPageTabName));
                 Assert.True(File.Exists(Path.Combine(folder, "server", "eula.txt")));
-                Assert.False(IsDisabled(folder));
+                var application = Application(folder);
+                Assert.False(application.ApplicationDisabled);
+                // The quote's print choices: the reporting database's quote layout, for one quote.
+                Assert.Contains(ZALDETIA.CenterpointUI.PrintQuoteReport.GetAvailableCenterpointReports(false, new WeltaRia.ProgrammingPoints.ProgrammingPoints(),
+                    null, application, new System.Collections.Generic.List<Guid>()), r => r.Name == "Quote" && r.Definition.Contains("LineItem"));
 
                 server.Kill();
                 Assert.True(StartAndWaitForWindow(folder, "dealer s3cret runcenterpoint - - - - - LocalMode", WeltaRia.CenterpointResources.Strings.StartPageTabName));
@@ -147,12 +151,12 @@ namespace Suite.Tests
             }
         }
 
-        /// <summary>Whether the installation's application object, for the dealer, finds the application disabled.</summary>
-        private static bool IsDisabled(string folder)
+        /// <summary>The installation's application object, for the dealer.</summary>
+        private static ZALDETIA.ApplicationObject.clsApplicationObject Application(string folder)
         {
             var application = new ZALDETIA.ApplicationObject.clsApplicationObject(folder);
             application.User.UserID = new Guid(System.Security.Cryptography.MD5.Create().ComputeHash(System.Text.Encoding.UTF8.GetBytes("dealer")));
-            return application.ApplicationDisabled;
+            return application;
         }
 
         // A wrong password is refused by the server and the program says so with its own message.

@@ -11,6 +11,8 @@ namespace DorroTo.RenderControl.Primes {
         // Members the PK libraries name (appended).
         RadiusDiameter = 3,
         // A dimension along the object: drawn at its angle.
-        AlongTheObject = Angle
+        AlongTheObject = Angle,
+        Angled = Angle,
+        Aligned = Angle
     }
 }

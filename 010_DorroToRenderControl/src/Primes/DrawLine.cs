@@ -46,7 +46,7 @@ namespace DorroTo.RenderControl.Primes
 		{;}
 		public DrawLine(float x, float y, float x2, float y2) : this(x, y, x2, y2, 0.0f, Color.Black, 0)
 		{;}
-		public DrawLine(float x, float y, float x2, float y2, float lw, Color c, short ls)
+		public DrawLine(float x, float y, float x2, float y2, float lw, Color c, short ls = 0)
 		{
 			this.p1x = x;
 			this.p1y = y;

@@ -62,7 +62,7 @@ namespace DorroTo.RenderControl.Primes
         // ===========================================================================
         public DrawRectangle() : this(0, 0, 0, 0, Color.Black, 0, 0f, PrimeFill.None) { }
 
-        public DrawRectangle(float p1x, float p1y, float width, float height, Color linecolor, short linestyle, float linewidth)
+        public DrawRectangle(float p1x, float p1y, float width, float height, Color linecolor, short linestyle = 0, float linewidth = 0)
         {
             // Each constructor routes through UniveralDrawRectangle so the line-style default is
             // applied in one place. Constructors that take no fill argument pass PrimeFill.None

@@ -38,7 +38,7 @@ namespace DorroTo.RenderControl.Primes
         /// Draw Text ...Constructor
         /// </summary>
         public DrawText(float x, float y, float size, System.Drawing.Color c, string text,
-            string face, int angle, int style)
+            string face, int angle = 0, int style = 0)
             : base()
         {
             this.p1x = x;

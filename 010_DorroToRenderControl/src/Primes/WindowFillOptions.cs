@@ -8,6 +8,8 @@ namespace DorroTo.RenderControl.Primes {
         None,
         DefaultColors,
         Solid,
-        NoFill = None
+        NoFill = None,
+        // Named by the older DEC controls (243).
+        SolidForeground = Solid
     }
 }

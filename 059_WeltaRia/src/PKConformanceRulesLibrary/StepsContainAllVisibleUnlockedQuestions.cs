@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Text;
+using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.PKConformanceRules;
 using WeltaRia;
 using WeltaRia.BusinessLogic;
@@ -133,7 +134,7 @@ namespace PKConformanceRulesLibrary
             List<QuestionInformation> visibleQuestionsInStepSet = new List<QuestionInformation>();
             // Only steps that are active for these sections count; a question in an inactive step
             // is treated as missing.
-            StepsInformation stepsInformation = StepHelper.GetActiveStepsFromQandA(sections, availableStepSetInformation, false, (HashSet<QuestionInformation>)null);
+            StepSetInformation stepsInformation = StepHelper.GetActiveStepsFromQandA(sections, availableStepSetInformation, false, (HashSet<QuestionInformation>)null);
             foreach (var step in stepsInformation.Steps)
             {
                 visibleQuestionsInStepSet.AddRange(step.Questions);

@@ -139,7 +139,7 @@ namespace WeltaRia
 			// Layout answers take effect only here, after the set is added to the group;
 			// dimensions and windows depend on the resulting layout.
 			oWS.ApplyLayoutChangesWrap();
-			oWS.Facing = oEdiData.Facing;
+			oWS.Facing = (FacingTypes)oEdiData.Facing;
 			oWS.GrowSize = oEdiData.WSGrowSize;
 
 			// An empty part name skips stained glass; a part with no stored data also leaves the
@@ -593,7 +593,7 @@ namespace WeltaRia
 			}		
 			oWG.WindowSets.Add(oWS);
 			oWS.ApplyLayoutChangesWrap();
-			oWS.Facing = oEdiData.Facing;
+			oWS.Facing = (FacingTypes)oEdiData.Facing;
 			
 			foreach ( EDIQuestionData Data in oEdiData.Dimensions )
 			{

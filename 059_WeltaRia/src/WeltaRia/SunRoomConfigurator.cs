@@ -5,7 +5,6 @@ using System.Windows.Forms;
 using System.Drawing;
 using System.Xml;
 using System.Runtime.InteropServices;
-using WeltaRia.DataAccess;
 using WeltaRia.RoomConfigurator;
 using WeltaRia.BusinessLogic;
 using ZALDETIA.CommonLibrary;
@@ -13,11 +12,9 @@ using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.CommonLibrary.ConfiguratorAndEditor;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.PKConformanceRules;
-using WeltaRia.CommonConfigurator;
 using WeltaRia.Data;
 using WeltaRia.DECGraphic;
 using WeltaRia.CommonQAManagement;
-using WeltaRia.ErrorHandler;
 
 namespace WeltaRia
 {

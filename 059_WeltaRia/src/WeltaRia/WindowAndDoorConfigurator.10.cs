@@ -3,21 +3,14 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
 using WeltaRia.Data;
-using ZALDETIA.BaseTypes;
-using ZALDETIA.BaseTypes.Quoting;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.ABTesting;
-using ZALDETIA.CommonLibrary.Apps;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.PerformanceData;
-using ZALDETIA.CommonLibrary.Search;
 using ZALDETIA.Errorhandler;
 using WeltaRia.BusinessLogic;
 using WeltaRia.DECGraphic;
 using WeltaRia.DECGraphic.BuildMore;
-using ZALDETIA.Services;
-using ZALDETIA.ServicesInterface;
-using ZALDETIA.CommonLibrary.Geometry;
 using TraceTool;
 
 namespace WeltaRia

@@ -2,23 +2,9 @@ using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.ABTesting;
-using ZALDETIA.ConfiguratorBusinessLogic;
-using ZALDETIA.ConfiguratorBusinessLogic.API;
-using ZALDETIA.ExchangeObjects;
 using WeltaRia.BusinessLogic;
-using WeltaRia.DataModelAccess.Contracts;
 using WeltaRia.Data;
-using ZALDETIA.ExtensionsLibrary.ParadigmPlus.Interaction;
-using ZALDETIA.QueryLibrary;
-using ZALDETIA.SalesOrderEntryLibrary.ApplicationObject;
-using ZALDETIA.SalesOrderEntryLibrary.Query;
-using ZALDETIA.Services.Contract;
-using WeltaRia.BusinessLogic.Extensions;
-using WeltaRia.ClassLibrary;
-using WeltaRia.DataAccess;
 using WeltaRia.DecGraphic;
-using DataAccess;
-using IConfigurator;
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -26,10 +12,9 @@ using System.Data.SQLite;
 using System.Linq;
 using System.Text;
 using System.Xml;
-using WindowAndDoorConfiguratorInterface;
 namespace WeltaRia
 {
-	public partial class WindowAndDoorConfigurator : MarshalByRefObject, IABTestConsumer, IABTestConsumerInAppDomain, IConfigurator.IConfigurator, IWindowAndDoorConfigurator, IConfiguratorNoDomain
+	public partial class WindowAndDoorConfigurator : MarshalByRefObject, IABTestConsumer, IABTestConsumerInAppDomain, IConfigurator, IWindowAndDoorConfigurator, IConfiguratorNoDomain
 	{
 		/// <summary>
 		/// Used for applying GlobalChanges - IE. Change the entire product from one series to the next.

@@ -5,14 +5,6 @@ using System.Xml;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.ABTesting;
 using ZALDETIA.CommonLibrary.Preferences;
-using WeltaRia.AProgrammingPoints;
-using WeltaRia.AProgrammingPoints.UI;
-using WeltaRia.ApplicationObject;
-using WeltaRia.ApplicationObject.DecAppInterfaces;
-using WeltaRia.ApplicationObject.DecGraphicServer;
-using WeltaRia.ConfiguratorBusinessLogic;
-using WeltaRia.DataAccess;
-using ZALDETIA.CommonLibrary.Pricing.Code.UI;
 
 namespace WeltaRia
 {

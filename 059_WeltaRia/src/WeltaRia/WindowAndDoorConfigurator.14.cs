@@ -8,8 +8,6 @@ using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.BusinessLogic;
 using WeltaRia.CommonQAManagement;
 using WeltaRia.Data;
-using WeltaRia.MxModels;
-using ZALDETIA.ProductUnit;
 
 namespace WeltaRia
 {
@@ -688,7 +686,7 @@ namespace WeltaRia
             }
             return null;
         }
-        private AnswerList GetValidCallSizeAnswers(Dimension dim, ZALDETIA.ApplicationObject.ParadigmPlusAppConfig appConfig)
+        private AnswerList GetValidCallSizeAnswers(Dimension dim, ParadigmPlusAppConfig appConfig)
         {
             AnswerList returnOptions = new AnswerList();
             if (dim != null)

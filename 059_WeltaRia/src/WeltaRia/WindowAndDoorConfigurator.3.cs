@@ -1,5 +1,4 @@
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Quotation.LibraryObjectParts;
 using WeltaRia.Data;
 using ZALDETIA.User;
 using System;

@@ -9,44 +9,18 @@ using System.Security.Policy;
 using System.Security.Permissions;
 
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.Interface;
-using ZALDETIA.ClassLibrary;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.IConfigurator;
-using ZALDETIA.ExpressConfigurator;
-using ZALDETIA.Csla.ApplicationQueryInterface;
-using ZALDETIA.Csla.DataAccessInterface;
-using ZALDETIA.Csla.DataAccess;
-using ZALDETIA.Csla.AProgrammingPoints;
-using ZALDETIA.UI;
-using ParadigmPlusAppConfig;
-using StockUnitDataAccessInterface;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 
 using WeltaRia.BillOfMaterials;
-using ConfiguratorBusinessLogic;
-using ZALDETIA.Services.Common;
-using WindowAndDoorConfiguratorInterface;
-using ZALDETIA.Services.Common.Data. Person;
-using ZALDETIA.Csla;
 
-using AOptimizer;
 using ZALDETIA.CommonLibrary.StockUnits;
 using WeltaRia.DEC;
-using DecGraphic = WeltaRia.DECGraphic.DecGraphicLib;
-using WeltaRia.Utilities;
-using ZALDETIA.Csla.Server;
-using WeltaRia.Forms;
-using WindowClassLibrary;
-using ZALDETIA.PartsClassLibrary;
 using System.Reflection;
 using System.Drawing;
-using ZALDETIA.CommonLibrary.Memory;
-using ZALDETIA.ErrorHandler;
 using System.Windows.Forms;
 using System.Dynamic;
-using RunCommandClientLib;
 using ZALDETIA.StockUnitDataAccess;
 
 //Added for Localization
@@ -55,17 +29,11 @@ using ZALDETIA.StockUnitDataAccess;
 #if (ZALDETIA_Windows || ZALDETIA_WPF)
 using DecGraphicResources;
 #else
-using ZALDETIA_DECGraphicResourcesPortable;
 #endif
 using TraceTool;
-using WindowTypeIDConstants;
 using System.Web;
 using System.Runtime.Remoting.Lifetime;
 using ZALDETIA.CommonLibrary.PerformanceData;
-using WeltaRia.Configurator.WebServices.WebControlLib;
-using ZALDETIA.ApplicationFramework;
-using ZALDETIA.IASIClassFactory;
-using ZALDETIA.ApplicationObjectInterface;
 #if ZALDETIA_WPF
 using ZALDETIA.CommonLibrary.Skinning;
 #endif
@@ -74,7 +42,7 @@ using ZALDETIA.CommonLibrary.Skinning;
 
 namespace WeltaRia
 {
-    public partial class WindowAndDoorConfigurator : MarshalByRefObject, ZALDETIA.CommonLibrary.ABTesting.IABTestConsumer, ZALDETIA.CommonLibrary.ABTesting.IABTestConsumerInAppDomain, IConfigurator.IConfigurator, IWindowAndDoorConfigurator.IWindowAndDoorConfigurator, ZALDETIA.IConfigurator.IConfiguratorNoDomain
+    public partial class WindowAndDoorConfigurator : MarshalByRefObject, ZALDETIA.CommonLibrary.ABTesting.IABTestConsumer, ZALDETIA.CommonLibrary.ABTesting.IABTestConsumerInAppDomain, IConfigurator, IWindowAndDoorConfigurator, IConfiguratorNoDomain
     {
 
     #region Enable/Disable Preference Changes

@@ -10,71 +10,24 @@ using System.Runtime.Remoting.Lifetime;
 using System.Text;
 using System.Xml;
 using System.Runtime.Versioning;
-using ZALDETIA.Services;
-using ZALDETIA.Services.CommandRequest;
 using System.Windows.Forms;
 using System.Xml.XPath;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.ExceptionLogging;
-using ZALDETIA.CommonLibrary.Export;
 using ZALDETIA.CommonLibrary.ABTesting;
-using ZALDETIA.CommonLibrary.Localization;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.Language;
-using ZALDETIA.CommonLibrary.Pricing;
 using ZALDETIA.CommonLibrary.PerformanceData;
-using ZALDETIA.CommonLibrary.ProductTree;
-using ZALDETIA.CommonLibrary.SpecialOrdersCommonLibrary;
-using ZALDETIA.CommonLibrary.Users;
-using ZALDETIA.CommonLibrary.WebDescription;
-using ZALDETIA.CommonLibrary.Global;
 using ZALDETIA.CommonLibrary.Preferences;
-using ZALDETIA.CommonLibrary.ProductionNotes;
-using ZALDETIA.CommonLibrary.Rooms;
-using ZALDETIA.CommonLibrary.RoomPricing;
-using ZALDETIA.CommonLibrary.SpecialOrders;
-using ZALDETIA.CommonLibrary.Sunroom;
-using ZALDETIA.CommonLibrary.Window;
-using ZALDETIA.CommonLibrary.Sizing;
-using ZALDETIA.CommonLibrary.Questions;
-using ZALDETIA.CommonLibrary.Sequences;
-using ZALDETIA.CommonLibrary.TranslationEngine;
-using ZALDETIA.CommonLibrary.BusinessLogic;
-using ZALDETIA.CommonLibrary.DataAccess;
-using ZALDETIA.CommonLibrary.PublicKey;
-using ZALDETIA.CommonLibrary.PreferencesCacheRepository;
 
 using ZALDETIA.ApplicationObject;
 using WeltaRia.ProgrammingPoints;
 using WeltaRia.Data;
-using WeltaRia.ProductTree;
-using WeltaRia.Quotation;
-using WeltaRia.Quotation.TouchQuoteCompatibility;
-using WeltaRia.Rooms;
-using WeltaRia.Rooms.Converters;
-using WeltaRia.SpecialOrders;
-using WeltaRia.SpecialOrders.TouchQuoteCompatibility;
-using WeltaRia.Sunroom;
-using WeltaRia.Sunroom.SunroomPrice;
-using WeltaRia.Window;
 
-using WeltaRia.BusinessLogic.Attic;
-using WeltaRia.BusinessLogic.Updates;
-using WeltaRia.BusinessLogic.Imports;
 
-using ZALDETIA.IASIClassFactory;
-using AProgrammingPoints;
-using ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceData;
 using System.IO;
-using ZALDETIA.WebServicesCommon.Gyros;
-using WeltaRia.DataAccess.StockUnit;
 using ZALDETIA.StockUnitDataAccess;
-using ZALDETIA.PartsClassLibrary.ClassLibrary;
-using PriceDataItem = WeltaRia.SpecialOrders.PriceDataItem;
-using ZALDETIA.PartsDataAccess;
 #endregion
 
 namespace WeltaRia

@@ -11,25 +11,11 @@ using WeltaRia.BusinessLogic;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.ABTesting;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.ConfigurableOptions;
-using ZALDETIA.CommonLibrary.ConfigurableOptions.BusinessLogicInterfaces;
-using ZALDETIA.CommonLibrary.ConfigurableOptions.UIInterfaces;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.DataAccess;
-using ZALDETIA.IASIClassFactoryInterface;
 using WeltaRia.Data;
 using WeltaRia.DEC;
 using WeltaRia.DECGraphic;
-using WeltaRia.RenderControl;
-using WeltaRia.UserInterface;
-using WeltaRia.WindowAndDoorConfiguratorInterface;
-using WeltaRia.WPF.PartnerSelectionStepForm;
 using ZALDETIA.PartsConfigurator;
-using ZALDETIA.RoomConfigurator;
-using DotNetCommonLibrary.ConfiguratorBusinessLogic;
-using IASIClassFactory;
-using WindowGroup = ZALDETIA.CommonLibrary.WindowGroup;
-using WindowSet = ZALDETIA.CommonLibrary.WindowSet;
 
 namespace WeltaRia
 {

@@ -12,36 +12,20 @@ using ZALDETIA;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.ABTesting;
-using ZALDETIA.CommonLibrary.AdHoc;
-using ZALDETIA.CommonLibrary.AdHoc2;
-using ZALDETIA.CommonLibrary.AdHoc3;
-using ZALDETIA.CommonLibrary.ComponentStatusWindow;
-using ZALDETIA.CommonLibrary.MessageService;
-using ZALDETIA.CommonLibrary.Nomenclature;
 using ZALDETIA.CommonLibrary.NameValue;
-using ZALDETIA.CommonLibrary.PartsCommon;
-using ZALDETIA.CommonLibrary.PartsCommon.PartsObservable;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.ServicesClientBase;
-using ZALDETIA.CommonLibrary.ProgressDisplay;
-using ZALDETIA.CommonLibrary.Touch;
-using ZALDETIA.CommonLibrary.Touch.BackgroundSaveQuery;
 
 using WeltaRia.BusinessLogic;
 using WeltaRia.Data;
-using WeltaRia.DECApp;
 using WeltaRia.DECGraphic;
 using WeltaRia.UI;
 
-using WeltaRiaAppConfig;
 
-using ZALDETIA.ProgrammingPoints;
-using ZALDETIA.IASIClassFactoryInterface;
 
 
 namespace WeltaRia
 {
-	public partial class WindowAndDoorConfigurator : System.MarshalByRefObject, ZALDETIA.CommonLibrary.ABTesting.IABTestConsumer, ZALDETIA.CommonLibrary.ABTesting.IABTestConsumerInAppDomain, ZALDETIA.IConfigurator, ZALDETIA.IWindowAndDoorConfigurator, ZALDETIA.IConfiguratorNoDomain
+	public partial class WindowAndDoorConfigurator : System.MarshalByRefObject, ZALDETIA.CommonLibrary.ABTesting.IABTestConsumer, ZALDETIA.CommonLibrary.ABTesting.IABTestConsumerInAppDomain, IConfigurator, IWindowAndDoorConfigurator, IConfiguratorNoDomain
 	{
         #region Old Quote Parameters
 

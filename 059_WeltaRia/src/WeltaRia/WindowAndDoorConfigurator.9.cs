@@ -10,14 +10,9 @@ using System.Reflection;
 using System.Drawing;
 using System.Diagnostics;
 
-using ZALDETIA.CommonLibrary.BusinessRules;
 using ZALDETIA.CommonLibrary.ConfiguratorAndEditor;
-using ZALDETIA.CommonLibrary.PartsCatalogUI;
 using ZALDETIA.CommonLibrary.PKConformanceRules;
-using ZALDETIA.CommonLibrary.Serialization;
 using ZALDETIA.CommonLibrary.UI;
-using ZALDETIA.CommonLibrary.Annotations.ABTesting;
-using ZALDETIA.CommonLibrary.Annotations;
 using ZALDETIA.CommonLibrary.Quotation;
 
 using WeltaRia;

@@ -9,12 +9,8 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.ABTesting;
 using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.BusinessLogic;
-using WeltaRia.BusinessLogic.ConfiguratorLineSelect;
 using WeltaRia.CommonQAManagement;
 using WeltaRia.Data;
-using WeltaRia.DontPanic.WindowsFormsAppLauncher;
-using WeltaRia.EmailMessages;
-using WeltaRia.Lite.Util;
 using WeltaRia.Log;
 using WeltaRia.WarmStart;
 

@@ -65,6 +65,9 @@ namespace ZALDETIA.CommonLibrary.Brands
         NotFound = 0,
         Access = 1,
         SqlLite = 2,
-        Nonexistent = NotFound
+        Nonexistent = NotFound,
+        // 059's ConfiguratorFilePaths names them: the brand's compact database (SQLite here, DeterminePPlusDBFile) and Access.
+        SqlCEDatabase = SqlLite,
+        MSAccessDatabase = Access
     }
 }

@@ -119,5 +119,21 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 		ConfigurationSessionInMsCostCalculated = 10182,
 		CopyLineInQuote = 10183,
 		CreateNewLine = 10184,
+		// Named by the older DEC controls (243).
+		NoOperation = 10185,
+		Undefined = 10186,
+		// Named by the configurator's screens (132).
+		ApplyDimensionToWindowSet = 10187,
+		ApplyDimensionToWindowSetGroup = 10188,
+		ApplyDimensionToWindowSetGroupGroup = 10189,
+		ApplyQuestionToGrilleapplication = 10190,
+		ApplyQuestionToGrillepattern = 10191,
+		ApplyQuestionToMullWindowGroup = 10192,
+		ApplyQuestionToWindow = 10193,
+		AssessmentApplyMultiChoice1St = 10194,
+		GenerateDescription = 10195,
+		NoTimingEntry = 10196,
+		TabDescriptionGenerateDescriptions = 10197,
+		UnknownOrNA = 10198
 	}
 }

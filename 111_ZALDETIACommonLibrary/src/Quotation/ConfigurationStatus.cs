@@ -6,6 +6,12 @@ namespace ZALDETIA.CommonLibrary
         None = 0,
         Opened,
         // Members the business logic names (appended).
-        CompletedNormally = 2
+        CompletedNormally = 2,
+        // 059's warm start converts its trial unit as not finished.
+        Incomplete = 3,
+        // Named by the older DEC controls (243).
+        Complete = CompletedNormally,
+        // Named by the configurator's screens (132).
+        AccessoriesAccepted = 4
     }
 }

@@ -210,6 +210,14 @@ namespace ZALDETIA.CommonLibrary
         // Named by 101 (the older tax helper, where 005's PricingShared has Contractor and ExtraItem).
         NonItem = Contractor, OptionalItem = ExtraItem,
         // Named by 118 (the load test wrapper): the base (window and door) configurator.
-        Base = WindowAndDoor
+        Base = WindowAndDoor,
+        // Named by the older DEC controls (243).
+        DEC = WindowAndDoor,
+        WindowSet = 622,
+        // Named by the configurator's screens (132).
+        AV = 623,
+        DACS = 624,
+        DECGraphic = 625,
+        eCenterpoint = 626
     }
 }

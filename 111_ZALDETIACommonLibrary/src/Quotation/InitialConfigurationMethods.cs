@@ -10,6 +10,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
         None = 3,
         PickedNomenclature = 4,
         QuestionSelections = 5,
-        Unspecified = 6
+        Unspecified = 6,
+        // 059's warm start: the unit came from the window set's defaulting rules.
+        WindowRules = 7
     }
 }

@@ -33,6 +33,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 078 (FormSpecialOrder: the engineering steps of a special order).
 		OfflineApprovalReceived = 22, Engineering_Ready_for_Approval, SalesChangesComplete, DrawingComplete, QuotePricedForBOM, Engineering_Complete,
 		// Named by 225 (a manual line asks for a special order).
-		Requesting = 28
+		Requesting = 28,
+		// Named by the older DEC controls (243).
+		Denied = 29
 	}
 }

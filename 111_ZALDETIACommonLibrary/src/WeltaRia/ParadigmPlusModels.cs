@@ -388,6 +388,18 @@ namespace WeltaRia
         impliedinfo = 69,
         llStatusAllWindows = 70,
         llStatusOnlySelectedWindow = 71,
+        // Named by the older DEC controls (243).
+        PartLevel = 72,
+        // Named by the configurator's screens (132).
+        Aggregate = 73,
+        Black = 74,
+        Informational = Information,
+        LimitationDefined = 76,
+        Red = 77,
+        // Members the brickmould PK library (008, 184) names (appended).
+        HardStop = 78,
+        // 059's ConfiguratorEDI names the parts' own limitations, which an order's unit does not report.
+        Part = 79,
     }
 
     public enum LimitationSources
@@ -460,6 +472,8 @@ namespace WeltaRia
         Validation = 67,
         generic = 68,
         ltUserReviewRecommended = 69,
+        // Members the brickmould PK library (008, 184) names (appended).
+        Other = 70,
     }
 
     /// <summary>

@@ -1,11 +1,8 @@
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Logging;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.UI;
-using ZALDETIA.DataAccessInterface;
 using WeltaRia.BusinessLogic;
-using WeltaRia.DataAccessInterface;
 using WeltaRia.DECGraphic.DecGraphicResources;
 using Microsoft.Win32;
 using System;
@@ -301,7 +298,7 @@ namespace WeltaRia.DECGraphic.BuildMore
                 {
                     // Created once. CanAccept is the command's execute predicate, so the button
                     // follows the cells' errors and quantities.
-                    _acceptCommand = new CommonLibrary.WPF.RelayCommand(() => this.Accept(), () => this.CanAccept());
+                    _acceptCommand = new ZALDETIA.CommonLibrary.WPF.RelayCommand(() => this.Accept(), () => this.CanAccept());
                 }
                 return _acceptCommand;
             }

@@ -12,7 +12,7 @@ namespace WeltaRia.DECGraphic.BuildMore
     /// <summary>
     /// Interaction logic for BuildMoreWindow.xaml
     /// </summary>
-    public partial class BuildMoreWindow : Window
+    public partial class BuildMoreWindow : System.Windows.Window
     {
         #region Constructors
 

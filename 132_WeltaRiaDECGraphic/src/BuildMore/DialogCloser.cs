@@ -2,6 +2,7 @@ using System.Windows;
 
 namespace WeltaRia.DECGraphic.BuildMore
 {
+    using Window = System.Windows.Window;
     /// <summary>
     /// Attached property that lets a view model close a window. A new value is written to
     /// Window.DialogResult; elements that are not windows are ignored.

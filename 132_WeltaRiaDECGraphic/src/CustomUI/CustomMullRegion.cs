@@ -6,18 +6,11 @@ namespace WeltaRia.DECGraphic.CustomUI
     using System.Windows.Controls.Primitives;
     using System.Windows.Media.Effects;
     using WeltaRia.DECGraphic.CustomUIEvents;
-    using Strings = ZALDETIA.Language.Strings;
     using VisualStudio = Microsoft.VisualBasic;
     using ZALDETIA.CustomUIFramework.Events;
     using WeltaRia.BusinessLogic;
-    using State = WeltaRia.DECGraphic.WindowGroup.DECWindowGroupState;
-    using WeltaRia.DECGraphic.WindowGroup;
     using WeltaRia.DECGraphic.Steps;
-    using DROVER = ZALDETIA.DataRover;
-    using ZALDETIA.Language;
     using ZALDETIA.User;
-    using DOR = ZALDETIA.DataObjectRuleEngine;
-    using ZALDETIA.ProposalProcessing;
 
     /// <summary>
     /// Plain settable container with no constructor, so every member starts at its default, Visible

@@ -14,7 +14,6 @@ using DorroTo.RenderControl.DrawDXF;
 using WeltaRia.ProgrammingPoints;
 using System.Collections.Generic;
 using ZALDETIA.ApplicationObject;
-using ZALDETIA.CommonLibrary.Logging;
 
 namespace WeltaRia.DecGraphic.PartsConfigurator
 {
@@ -318,7 +317,7 @@ namespace WeltaRia.DecGraphic.PartsConfigurator
                         bool bAllConfigurationsUsed = true;
                         // The unzipped PPX text becomes the master's unit configuration; error
                         // text and the all-used flag are not checked.
-                        oLIM.UnitConfiguration = UnitConfigHash.FixUnitConfig(oLIM, PPXFile, ref strErrorMessage, ref bAllConfigurationsUsed);
+                        oLIM.UnitConfiguration = UnitConfigHash.FixUnitConfig(oLIM, PPXFile, ref strErrorMessage, out bAllConfigurationsUsed);
                     }
                 }
             }

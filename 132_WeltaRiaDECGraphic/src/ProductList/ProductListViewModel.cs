@@ -254,10 +254,10 @@ namespace WeltaRia.DECGraphic.ProductList
                 this._dataAccess = dataAccess;
                 _productListBackendName = productListBackendName;
                 MultiBrandProductListQuestionList questions = null;
-                // LoadProductList fills questions and _sourceTiles through ref parameters. Both of
+                // LoadProductList fills questions and _sourceTiles through out parameters. Both of
                 // them must be set before the view models below are built over them.
                 BusinessLogicProductLists.LoadProductList(
-                    dataAccess, productListBackendName, ref questions, ref _sourceTiles);
+                    dataAccess, productListBackendName, out questions, out _sourceTiles);
 
                 Questions = new ProductListQuestionListViewModel(questions);
 
@@ -683,7 +683,7 @@ namespace WeltaRia.DECGraphic.ProductList
 
         public IReadOnlyList<ProductListSelectedAnswer> GetSelectedQuestionAnswerNames()
         {
-            return this.AllQuestions.GetSelectedQuestionAnswerNames();
+            return this.AllQuestions.GetSelectedQuestionAnswerNames(-1);
         }
 
         public MultiBrandProductListQuestionList AllQuestions

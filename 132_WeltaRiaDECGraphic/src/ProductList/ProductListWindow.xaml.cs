@@ -10,7 +10,7 @@ using System.Windows;
 
 namespace WeltaRia.DECGraphic.ProductList
 {
-    public partial class ProductListWindow : Window
+    public partial class ProductListWindow : System.Windows.Window
     {
         #region Constructors
 

@@ -11,14 +11,8 @@ using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.BusinessLogic;
 using WeltaRia.Data;
-using WeltaRia.Data.Localization;
 using WeltaRia.DECGraphic.DecGraphicResources;
-using WeltaRia.DECGraphic.Pricing;
-using WeltaRia.DECGraphic.Questions;
-using WeltaRia.DECGraphic.Resources;
 using WeltaRia.DECGraphic.Steps.Pricing;
-using WeltaRia.DECGraphic.Utilities;
-using WeltaRia.DECGraphic.Utilities.UI;
 
 namespace WeltaRia.DECGraphic.Steps
 {
@@ -349,7 +343,7 @@ namespace WeltaRia.DECGraphic.Steps
 
             // Worker threads do not inherit the UI thread culture, so both cultures are captured
             // here and applied on the worker before pricing runs.
-            CommonLibrary.ThreadCultureParameters threadCulture = new CommonLibrary.ThreadCultureParameters
+            ZALDETIA.CommonLibrary.ThreadCultureParameters threadCulture = new ZALDETIA.CommonLibrary.ThreadCultureParameters
             {
                 ThreadCulture = System.Threading.Thread.CurrentThread.CurrentCulture,
                 ThreadUICulture = System.Threading.Thread.CurrentThread.CurrentUICulture
@@ -372,7 +366,7 @@ namespace WeltaRia.DECGraphic.Steps
             {
                 object[] arguments = (object[])e.Argument;
                 CustomerPriceWorkerParameters args = (CustomerPriceWorkerParameters)arguments[0];
-                ConfigurationSessionHelper.SetWorkerThreadCultureInfo((CommonLibrary.ThreadCultureParameters)arguments[1]);
+                ConfigurationSessionHelper.SetWorkerThreadCultureInfo((ZALDETIA.CommonLibrary.ThreadCultureParameters)arguments[1]);
                 if (args.CurrentConfiguratorState == CurrentConfiguratorState.DisplayProduct ||
                     args.CurrentConfiguratorState == CurrentConfiguratorState.DisplayQuestionsOverWholeWindow ||
                     args.CurrentConfiguratorState == CurrentConfiguratorState.DisplayPriceInformation)
@@ -407,7 +401,7 @@ namespace WeltaRia.DECGraphic.Steps
             {
                 if (_customerPricingRestartWG == this.WindowGroup)
                 {
-                    var threadCulture = new CommonLibrary.ThreadCultureParameters
+                    var threadCulture = new ZALDETIA.CommonLibrary.ThreadCultureParameters
                     {
                         ThreadCulture = System.Threading.Thread.CurrentThread.CurrentCulture,
                         ThreadUICulture = System.Threading.Thread.CurrentThread.CurrentUICulture

@@ -1,15 +1,6 @@
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.DataAccessInterface;
-using ZALDETIA.ErrorHandler;
-using ZALDETIA.IConfigurator;
 using WeltaRia.BusinessLogic;
-using WeltaRia.BusinessLogic.Changes;
-using WeltaRia.BusinessLogic.Limitations;
-using WeltaRia.BusinessLogic.QuoteAndOrderParts;
-using WeltaRia.Interface;
 using WeltaRia.UI;
-using ZALDETIA.Wrap;
-using DecGraphic;
 using Steps = WeltaRia.DECGraphic.Steps;
 using Microsoft.Win32;
 using System;

@@ -7,18 +7,12 @@ using System.Windows.Input;
 
 using ZALDETIA;
 using DorroTo;
-using ZALDETIA.FilePath;
-using ZALDETIA.InputOutput;
-using ZALDETIA.BorderProfile;
-using ZALDETIA.BorderProfile.BusinessLogic;
 using ZALDETIA.CommonLibrary;
 using WeltaRia;
 using WeltaRia.BusinessLogic;
 using WeltaRia.Data;
 using WeltaRia.UI;
-using WeltaRia.UI.RenderControlExtensions;
 
-using DorroTo.RenderControl.Use;
 
 namespace WeltaRia.DECGraphic.Steps
 {

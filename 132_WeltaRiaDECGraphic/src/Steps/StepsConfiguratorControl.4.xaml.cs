@@ -16,13 +16,8 @@ namespace WeltaRia.DECGraphic.Steps
     using DorroTo.RenderControl;
     using Data;
     using BusinessLogic;
-    using CenterpointLibrary2014;
-    using ErrorHandler;
-    using ParadigmPlus.UI;
-    using PartsClassLibrary;
     using Question.Warning;
     using Questions;
-    using User;
 
     public partial class StepsConfiguratorControl : UserControl, IDisposable
     {

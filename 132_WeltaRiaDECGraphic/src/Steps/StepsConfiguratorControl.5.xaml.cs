@@ -1,9 +1,6 @@
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Enums;
 using ZALDETIA.CommonLibrary.PerformanceData;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonUI;
-using ZALDETIA.CommonUI.Behaviors;
 using DorroTo.RenderControl;
 using WeltaRia.BusinessLogic;
 using WeltaRia.DEC;
@@ -12,7 +9,6 @@ using WeltaRia.DECGraphic.Steps.Questions;
 using WeltaRia.Data;
 using WeltaRia.ProgrammingPoints;
 using ZALDETIA.User;
-using IgnitionUI;
 using System;
 using System.Collections;
 using System.Collections.Generic;

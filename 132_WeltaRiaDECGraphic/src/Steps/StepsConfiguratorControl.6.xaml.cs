@@ -13,9 +13,6 @@ using WeltaRia.Data;
 using WeltaRia.DEC;
 using WeltaRia.DECGraphic.Steps.Pricing;
 using WeltaRia.DECGraphic.Steps.Questions;
-using CommonUI;
-using WeltaRia.DataAccess;
-using WeltaRia.DataAccessInterface;
 
 namespace WeltaRia.DECGraphic.Steps {
     /// <summary>

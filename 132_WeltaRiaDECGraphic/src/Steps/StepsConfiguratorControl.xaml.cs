@@ -1,36 +1,11 @@
-using ZALDETIA.CommonLibrary.BomExport;
 using ZALDETIA.CommonLibrary.Constants;
-using ZALDETIA.CommonLibrary.CustomChoEnums;
-using ZALDETIA.CommonLibrary.Logging;
-using ZALDETIA.CommonLibrary.ManufacturingSpecifications.Obretro;
 using ZALDETIA.CommonLibrary.Preferences;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Send.DEC_FMM;
-using ZALDETIA.CommonLibrary.Status;
-using ZALDETIA.CommonLibrary.UnitPricing;
-using WeltaRia.Assessment;
-using WeltaRia.BomConstruction.ConfiguratorIntegration;
 using WeltaRia.BusinessLogic;
-using WeltaRia.BusinessLogic.Debugging;
 using WeltaRia.Data;
 using WeltaRia.DEC;
-using WeltaRia.DEC.Routing;
-using WeltaRia.DEC.Subsession;
-using WeltaRia.DEC.SwitchableCulture;
-using WeltaRia.DECGraphic.Assessments.Steps.Debugging;
-using WeltaRia.DECGraphic.DEC.Debugging;
-using WeltaRia.DECGraphic.Steps.LimitationsList;
-using WeltaRia.DECGraphic.Steps.Limitss;
-using WeltaRia.DECGraphic.Steps.MultiUnitPanel;
-using WeltaRia.DECGraphic.Steps.Preview;
 using WeltaRia.DECGraphic.Steps.Questions;
-using WeltaRia.DECGraphic.Steps.Summary.BIM_BOM;
-using WeltaRia.PricingRule;
-using WeltaRia.PropertyWindow;
-using WeltaRia.QuestionAnswerUI.OverriddenAnswerReasons.SuggestedNewValue;
 using WeltaRia.UI;
-using WeltaRia.Utility;
-using Infragistics.Windows.Editors;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -40,11 +15,7 @@ using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Controls.Primitives;
 using WPF = System.Windows.Controls;
-using WeltaRia.DECGraphic.Steps.Decorative_Handling;
 using System.Windows.Forms.Integration;
-using WeltaRia.QuestionAnswerUI.OverriddenAnswerReasons;
-using WeltaRia.DECGraphic.Steps.Common;
-using WeltaRia.Utility.Logging;
 namespace WeltaRia.DECGraphic.Steps
 {
     public partial class StepsConfiguratorControl : System.Windows.Controls.UserControl, IDisposable

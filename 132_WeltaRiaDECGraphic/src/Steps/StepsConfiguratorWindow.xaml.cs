@@ -12,10 +12,7 @@ using ZALDETIA.CommonLibrary;
 using WeltaRia.Data;
 using ZALDETIA.Errorhandler;
 using WeltaRia.DECGraphic.DecGraphicResources;
-using ConfiguratorBusinessLogic.Configuration;
 using WeltaRia.BusinessLogic;
-using WeltaRia.BusinessLogic.Configuration;
-using WeltaRia.Utility;
 #endregion
 
 namespace WeltaRia.DECGraphic.Steps
@@ -24,7 +21,7 @@ namespace WeltaRia.DECGraphic.Steps
 	/// <summary>
 	/// Interaction logic for StepsConfigurator.xaml
 	/// </summary>
-	public partial class StepsConfiguratorWindow : Window, IDisposable, IConfigurationDEC
+	public partial class StepsConfiguratorWindow : System.Windows.Window, IDisposable, IConfigurationDEC
 	{
 		private StepsConfiguratorControl UnitConfiguratorControl;
 
@@ -69,7 +66,7 @@ namespace WeltaRia.DECGraphic.Steps
 			// Keeps only the folder part of the assembly path by cutting at the last backslash, so
 			// the style dictionaries are looked up beside this assembly.
 			windowLocation = windowLocation.Substring(0, windowLocation.LastIndexOf("\\"));
-			Collection<ResourceDictionary> dicts = CommonLibrary.WPF.ResourceDictionaryManager.GetMergedResourceDictionaries(windowLocation, new List<string>() {"StepsResourceDictionary.xaml", "CustomStepsResourceDictionary.xaml" });
+			Collection<ResourceDictionary> dicts = ZALDETIA.CommonLibrary.WPF.ResourceDictionaryManager.GetMergedResourceDictionaries(windowLocation, new List<string>() {"StepsResourceDictionary.xaml", "CustomStepsResourceDictionary.xaml" });
 			// A null result means no dictionaries were loaded, and the window keeps only its own
 			// resources.
 			if (dicts != null)

@@ -4,7 +4,6 @@ namespace WeltaRia.DECGraphic.Steps
     using System.Windows;
     using System.Windows.Controls;
     using WeltaRia.BusinessLogic.Resources;
-    using WeltaRia.DECGraphic.WindowGroup;
 
     public static class StepsHelperMethods
     {

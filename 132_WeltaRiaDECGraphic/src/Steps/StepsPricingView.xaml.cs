@@ -10,16 +10,12 @@ namespace WeltaRia.DECGraphic.Steps
     using System.Windows;
     using System.Windows.Controls;
     using System.Windows.Forms;
-    using Xceed.Wpf.Toolkit;
     using WeltaRia.BusinessLogic.Resources;
     using DW = System.Drawing;
-    using WeltaRia.DECGraphic.IPO;
     using WeltaRia.BusinessLogic;
-    using State = WeltaRia.DECGraphic.WindowGroup.DECWindowGroupState;
     using VisualStudio = Microsoft.VisualBasic;
     using ZALDETIA.User;
     using ZALDETIA.CustomUIFramework.Events;
-    using WeltaRia.DECGraphic.WindowGroup;
     using System.Windows.Media;
 
     /// <summary>

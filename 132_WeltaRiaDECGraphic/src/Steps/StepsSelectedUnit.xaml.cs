@@ -43,7 +43,7 @@ namespace WeltaRia.DECGraphic.Steps
 			// ToolTip must be set first, or this throws.
 			if (string.Equals(tbName.Text, tbName.ToolTip.ToString()))
 			{
-				CommonLibrary.UIHelper.TextBlock_ToolTipOpening(tbName, e);
+				ZALDETIA.CommonLibrary.UIHelper.TextBlock_ToolTipOpening(tbName, e);
 			}
 		}
 	}

@@ -379,7 +379,7 @@ namespace WeltaRia
 				SpecialOrderControl soc01 = (SpecialOrderControl)TP.Controls[0];
 				if(soc01.Document.Trim().Length == 0)
 				{
-					MessageBox.Show(this, DecGraphicResources.Strings.InstructionsAreRequired, this.Text);
+					MessageBox.Show(this, DECGraphic.DecGraphicResources.Strings.InstructionsAreRequired, this.Text);
 					bRet = false;
 					break;
 				}

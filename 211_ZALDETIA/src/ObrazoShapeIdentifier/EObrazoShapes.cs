@@ -1,4 +1,4 @@
-using DorroTo.RenderControl.Primes.DrawRegion;
+using static DorroTo.RenderControl.Primes.DrawRegion;
 using DorroTo.RenderControl.Primes;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.ShapeIdentifier;

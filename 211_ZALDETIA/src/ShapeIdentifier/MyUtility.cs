@@ -1,6 +1,6 @@
 using System;
 using ZALDETIA.CommonLibrary;
-using DorroTo.RenderControl.Primes.DrawRegion;
+using static DorroTo.RenderControl.Primes.DrawRegion;
 using System.Collections;
 using DorroTo.RenderControl.Primes;
 

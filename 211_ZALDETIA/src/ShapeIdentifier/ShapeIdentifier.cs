@@ -1,4 +1,4 @@
-using DorroTo.RenderControl.Primes.DrawRegion;
+using static DorroTo.RenderControl.Primes.DrawRegion;
 using ZALDETIA.CommonLibrary;
 using DorroTo.RenderControl.Primes;
 

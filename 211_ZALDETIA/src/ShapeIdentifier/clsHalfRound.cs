@@ -1,5 +1,5 @@
 using System.Collections;
-using DorroTo.RenderControl.Primes.DrawRegion;
+using static DorroTo.RenderControl.Primes.DrawRegion;
 
 namespace ZALDETIA.ShapeIdentifier
 {

@@ -2,7 +2,7 @@ using System.Collections;
 using System.Drawing;
 
 using ZALDETIA.CommonLibrary;
-using DorroTo.RenderControl.Primes.DrawRegion;
+using static DorroTo.RenderControl.Primes.DrawRegion;
 
 namespace ZALDETIA.ShapeIdentifier
 {

@@ -7,7 +7,6 @@ using System.Xml;
 
 using Microsoft.XmlDiffPatch;
 
-using WeltaRia.CommonUI;
 
 using WeltaRia;
 

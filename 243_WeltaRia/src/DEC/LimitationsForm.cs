@@ -8,6 +8,9 @@ using WeltaRia;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.User;
 using DorroTo.LimitationControl;
+using ParadigmPlus = WeltaRia;
+using User = ZALDETIA.User;
+using CommonLibrary = ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.DEC
 {

@@ -12,7 +12,6 @@ using DorroTo.RenderControl;
 using DorroTo.RenderControl.Primes;
 using WeltaRia.Data;
 using WeltaRia.DEC.DECResources;
-using xmlDiff = Microsoft.XmlDiffPatch.XmlDiff;
 
 namespace WeltaRia.DEC
 {

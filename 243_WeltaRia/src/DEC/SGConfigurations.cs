@@ -3,6 +3,7 @@ using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
 using WeltaRia.Data;
+using TreeNode = System.Windows.Forms.TreeNode;
 
 namespace WeltaRia.DEC
 {

@@ -405,7 +405,7 @@ namespace WeltaRia.DEC
             propControl.GoToNextControlOnEnter = true;
             propControl.BackColor = SystemColors.HotTrack;
             propControl.Dock = DockStyle.Fill;
-            propControl.Location = new Point(0, 48);
+            propControl.Location = new System.Drawing.Point(0, 48);
             propControl.Size = new Size(440, 256);
             propControl.Name = "propControl" + i.ToString();
             propControl.TabIndex = i;
@@ -511,7 +511,7 @@ namespace WeltaRia.DEC
                   {
                      PropAttributeItem bevelPropItem = new PropAttributeItem("Bevel Width", oSGPiece.BevelWidth);
                      bevelPropItem.Tag = oSGPiece;
-                     bevelPropItem.Type = PropAttributeType.Dropdown;
+                     bevelPropItem.Type = PropAttributeType.DropDown;
                      bevelPropItem.Values.Clear();
                      foreach (string sItem in alBevelWidthList)
                      {
@@ -529,7 +529,7 @@ namespace WeltaRia.DEC
                   if (oSGPiece.HasGrain)
                   {
                      PropAttributeItem grainPropItem = new PropAttributeItem("Grain Direction", oSGPiece.GrainDirection.ToString() + "°");
-                     grainPropItem.Type = PropAttributeType.DropdownImage;
+                     grainPropItem.Type = PropAttributeType.DropDownImage;
                      // Picks one of the twelve grain icons by folding the angle into 0–179 and
                      // stepping every 15 degrees. For example, 135° gives 135 / 15 = 9, and 190°
                      // gives 10 / 15 = 0.
@@ -557,7 +557,7 @@ namespace WeltaRia.DEC
          {
             SGExploreGlassLayers oSGExploreGlassLayers = new SGExploreGlassLayers();
             oSGExploreGlassLayers.Dock = DockStyle.Fill;
-            oSGExploreGlassLayers.Location = new Point(0, 48);
+            oSGExploreGlassLayers.Location = new System.Drawing.Point(0, 48);
             oSGExploreGlassLayers.Size = new Size(440, 256);
             oSGExploreGlassLayers.Name = "ExploreGlassLayers";
             oSGExploreGlassLayers.GlassModified += new SGExploreGlassLayers.OnGlassModified(OnGlassModified);
@@ -888,7 +888,7 @@ namespace WeltaRia.DEC
                {
                   // RemovePiece returns null when the layer has no piece with that ID. The search
                   // stops at the first layer that gave one up.
-                  SGPiece oSGPiece = oSGLayer.RemovePiece(oLayer.oLayerID);
+                  SGPiece oSGPiece = (SGPiece)oSGLayer.RemovePiece(oLayer.oLayerID);
                   if (oSGPiece != null)
                   {
                      oSGCurrentLayer.AddPiece(oSGPiece);

@@ -4,6 +4,7 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Text.RegularExpressions;
 using System.Windows.Forms;
+using ZALDETIA.UserManagement;
 
 namespace WeltaRia.DEC
 {

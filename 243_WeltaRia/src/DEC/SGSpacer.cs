@@ -202,10 +202,10 @@ namespace WeltaRia.DEC
 				PropAttributeItem attribHeartline = new PropAttributeItem("Heartline", oSpacer.Heartline);
 				propControlSpacer.AddCategoryAttribute(newID, ref attribHeartline);
 
-				PropAttributeItem attribType = new PropAttributeItem("Type", (object)oSpacer.Type);
+				PropAttributeItem attribType = new PropAttributeItem("Type", oSpacer.Type.ToString());
 				propControlSpacer.AddCategoryAttribute(newID, ref attribType);
 
-				PropAttributeItem attribChannelType = new PropAttributeItem(SGHelper.sBoxChannel + "Type", (object)oSpacer.ChannelType);
+				PropAttributeItem attribChannelType = new PropAttributeItem(SGHelper.sBoxChannel + "Type", oSpacer.ChannelType.ToString());
 				propControlSpacer.AddCategoryAttribute(newID, ref attribChannelType);
 
 				PropAttributeItem attribThickness = new PropAttributeItem("Thickness", oSpacer.Thickness);
@@ -264,7 +264,7 @@ namespace WeltaRia.DEC
 				UpdateStatus("Checking spacer types ...");
 				// Empty type, empty width and zero thickness fetch the spacer catalogue without
 				// the filters that SelectMaterial applies.
-				Spacer [] aSpacer = oDA.GetSGSpacerList("", "", 0f);
+				System.Collections.ArrayList aSpacer = oDA.GetSGSpacerList("", "", 0f);
 				foreach (Spacer oSpacer in aSpacer)
 				{
 					if(regex.IsMatch(oSpacer.PartNumber))
@@ -335,7 +335,7 @@ namespace WeltaRia.DEC
 				fPartWidth = (float)(WeltaRia.SGFunctions.GetDecimal(SGHelper.oSG.TotalThickness) - 2 * WeltaRia.SGFunctions.GetDecimal(SGHelper.oSG.Backer.Thickness));
 			}
 
-			Spacer[] arrSpacer = oDA.GetSGSpacerList(oSG.Spacer.LimitationType, oSG.Spacer.LimitationWidth, fPartWidth);
+			System.Collections.ArrayList arrSpacer = oDA.GetSGSpacerList(oSG.Spacer.LimitationType, oSG.Spacer.LimitationWidth, fPartWidth);
 			SGSelectPart oSGSelectPart = new SGSelectPart(arrSpacer, SGSelectPart.Type.Spacer);
 
 			System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;

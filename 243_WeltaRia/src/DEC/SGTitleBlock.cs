@@ -3,7 +3,6 @@ using System.Collections;
 using System.Drawing;
 using System.Drawing.Text;
 using WeltaRia.Data;
-using DataAccess;
 using System.Windows.Forms;
 using DorroTo.RenderControl.Primes;
 
@@ -330,7 +329,7 @@ namespace WeltaRia.DEC
 				DrawText dt = new DrawText();
 				dt.Face = new System.Drawing.FontFamily(GenericFontFamilies.Monospace).ToString();
 
-				dt.Style = FontStyle.Regular;
+				dt.Style = (int)FontStyle.Regular;
 				
 				dt.X1 = 0;
 				// Lines are spaced 1.3 times the font size, and the first line already sits one

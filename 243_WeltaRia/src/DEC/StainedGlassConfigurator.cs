@@ -12,10 +12,10 @@ using WeltaRia;
 using WeltaRia.UI;
 using WeltaRia.Data;
 using WeltaRia.BusinessLogic;
-using WeltaRia.QuestionAttributes;
 using WeltaRia.CommonQAManagement;
 using ZALDETIA.CommonLibrary;
 using DorroTo.LimitationControl;
+using CommonLibrary = ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.DEC
 {
@@ -735,7 +735,7 @@ namespace WeltaRia.DEC
 				}
 
 				// The menu does not always position itself correctly, hence the 2 * ButtonWidth offset.
-				cmLoadMenu.Show((Control)sender, new Point(-2 * btnLoadConfiguration.Width, btnLoadConfiguration.Height-6));
+				cmLoadMenu.Show((Control)sender, new System.Drawing.Point(-2 * btnLoadConfiguration.Width, btnLoadConfiguration.Height-6));
 			}
 		}
 		#endregion
@@ -864,7 +864,7 @@ namespace WeltaRia.DEC
 		private void menuChooseShape_Click(object sender, System.EventArgs e)
 		{
 			alPrimeContainers = null;
-			WeltaRia.WindowTypes eShape = ParadigmPlus.WindowTypes.Other;
+			WeltaRia.WindowTypes eShape = WeltaRia.WindowTypes.Other;
 			SGUnitTypeOption ytoSelectedOption = null;
 				
 			// When the owner handles ChooseNewShape, it fills in the containers, window ID, shape
@@ -1121,7 +1121,7 @@ namespace WeltaRia.DEC
 			// change.
 			bSaved = false;
 			alLimitations = new ArrayList();
-			m_oSG = SGHelper.oSG;
+			m_oSG = (StainedGlass)SGHelper.oSG;
 			
 			if(m_oSG != null)
 				alLimitations.AddRange(sgQuestionWindow1.UpdateLimitations(bAgainstDatabase));

@@ -61,7 +61,7 @@ namespace WeltaRia.DEC
         private clsLineItemMaster m_oOrigLIM;     // cached so file doesn't have to be reprocessed on load
         private clsLineItemMaster m_oCurrLIM;     // cached so file doesn't have to be reprocessed on load
         private Convertor m_oConvert;
-        private SeldaVexAppConfig m_oAppConfig;
+        private ParadigmPlusAppConfig m_oAppConfig;
         private clsUser m_oUser;
         private Cursor m_oPrevCursor = Cursors.Default;
 
@@ -83,7 +83,7 @@ namespace WeltaRia.DEC
         /// All conversion and pricing work happens here, before the form is shown. The caller's
         /// cursor is restored only after the work finishes.
         /// </summary>
-        public ViewPricing(SeldaVexAppConfig appConfig, clsUser user, AWindowGroup origWindows, 
+        public ViewPricing(ParadigmPlusAppConfig appConfig, clsUser user, AWindowGroup origWindows, 
             AWindowGroup currWindows, Convertor convert, Cursor prevCursor, Icon appIcon)
 		{
 			//

@@ -7,7 +7,6 @@ using WeltaRia;
 using WeltaRia.UI;
 using WeltaRia.BusinessLogic;
 using WeltaRia.Wrap;
-using WindowClassLibrary;
 using WeltaRia.Data;
 namespace WeltaRia.DEC
 {

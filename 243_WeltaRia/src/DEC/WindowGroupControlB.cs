@@ -10,7 +10,8 @@ using WeltaRia.Data;
 using WeltaRia.BusinessLogic;
 using WeltaRia.CommonQAManagement;
 using System.Linq;
-using PropControlResources = DorroTo.PropControl.Resources;
+using PropControlResources = DorroTo.PropControl.PropControlResources;
+using ParadigmPlus = WeltaRia;
 
 
 
@@ -912,7 +913,7 @@ namespace WeltaRia.DEC
                 AppConfig,
                 this.ParentForm,
                 this.ParentForm.Icon,
-                oIDA.ConfiguratorImagesPath);
+                oIDA.ConfiguratorImagesPath, null);
         }
         #endregion
     }

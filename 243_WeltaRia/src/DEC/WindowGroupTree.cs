@@ -7,7 +7,6 @@ using System.Windows.Forms;
 
 using ZALDETIA.CommonLibrary;
 using WeltaRia;
-using WeltaRia.Interface;
 
 namespace WeltaRia.DEC {
     /// <summary>
@@ -36,7 +35,7 @@ namespace WeltaRia.DEC {
         private Dictionary<Guid, System.Windows.Forms.TreeNode> m_WrapMap;
         private bool m_IgnoreSelect;
         private bool m_NotInitialized;
-        private WeltaRia.SeldaVexAppConfig m_oAppConfig;
+        private ParadigmPlusAppConfig m_oAppConfig;
         private System.ComponentModel.IContainer components;
 
         private enum WGTreeNodeType {
@@ -101,7 +100,7 @@ namespace WeltaRia.DEC {
         /// set. The handler is attached after the first build, so it never runs against an empty
         /// tree.
         /// </summary>
-        public void Initialize(AWindowGroup oWG, SeldaVexAppConfig oAppConfig) {
+        public void Initialize(AWindowGroup oWG, ParadigmPlusAppConfig oAppConfig) {
             m_NotInitialized = false;
 
             m_oWG = oWG;

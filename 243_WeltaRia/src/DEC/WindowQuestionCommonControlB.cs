@@ -5,14 +5,15 @@ using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.PerformanceData;
 using DorroTo.PropControl;
-using DorroTo.PropControl.Resources;
+using PropControlResources = DorroTo.PropControl.PropControlResources;
 using WeltaRia;
 using WeltaRia.BusinessLogic;
 using WeltaRia.BusinessLogic.Resources;
 using WeltaRia.CommonQAManagement;
 using WeltaRia.UI;
-using WeltaRia.Wrap.WrapQuestionControlB;
 using System.Collections.Generic;
+using WrapQuestionTag = WeltaRia.Wrap.WrapQuestionControlB.WrapQuestionTag;
+using CommonLibrary = ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.DEC
 {
@@ -1015,7 +1016,7 @@ namespace WeltaRia.DEC
             PropCategoryItem oPCI = new PropCategoryItem(Name);
             DimensionList oCommonDimensions = this.m_InterrD.MakeCommonDimensions(SourceWindows);
 
-            oPCI.Expanded = oWindow != null ? (oWindow.DimensionGroup.CurrentState == ExpandedState.EXPANDED) : true;
+            oPCI.Expanded = oWindow != null ? (oWindow.DimensionGroup.CurrentState == ExpandedState.Expanded) : true;
 
             foreach (Dimension d in oCommonDimensions)
             {
@@ -1050,7 +1051,7 @@ namespace WeltaRia.DEC
                 {
                     PropCategoryItem oPCI = new PropCategoryItem(oQG.Name);
                     oPCI.Visible = ShowQuestions;
-                    oPCI.Expanded = oQG.CurrentState == ExpandedState.EXPANDED;
+                    oPCI.Expanded = oQG.CurrentState == ExpandedState.Expanded;
 
                     // Bug #43: Set up Information Link settings
                     if (oQG.InfoLinkDefined() && oQG.InfoLinkIconDefined())
@@ -1885,7 +1886,7 @@ namespace WeltaRia.DEC
             ArrayList lValues = new ArrayList();
             bool mixedAnswers = false;
 
-            sValue = PropControlHelper.GetDimensionAnswerString(oWGQT.oD, this.sMixedAnswerLabel, false, lValues, out ePAT, out mixedAnswers, this.m_oNumericDisplayParameters);
+            sValue = PropControlHelper.GetDimensionAnswerString(oWGQT.oD, this.sMixedAnswerLabel, false, lValues, ref ePAT, ref mixedAnswers, this.m_oNumericDisplayParameters);
 
             // Window-group dimensions whose answers differ are left out entirely instead of being
             // shown with the mixed label.
@@ -2095,7 +2096,7 @@ namespace WeltaRia.DEC
                 if (lSourceNotNull)
                 {
                     oGridCat = new PropCategoryItem(lSourceWindows[0].GrilleQuestionGroup.Name);
-                    oGridCat.Expanded = lSourceWindows[0].GrilleQuestionGroup.CurrentState == ExpandedState.EXPANDED;
+                    oGridCat.Expanded = lSourceWindows[0].GrilleQuestionGroup.CurrentState == ExpandedState.Expanded;
 
                     //Bug #43: Set up Information Link settings
                     if (lSourceWindows[0].GrilleQuestionGroup.InfoLinkDefined() && lSourceWindows[0].GrilleQuestionGroup.InfoLinkIconDefined())
@@ -2485,7 +2486,7 @@ namespace WeltaRia.DEC
             PropAttributeType ePAT = PropAttributeType.Unspecified;
             ArrayList lValues = new ArrayList();
             bool mixedAnswers = false;
-            sValue = PropControlHelper.GetDimensionAnswerString(oD, this.sMixedAnswerLabel, true, lValues, out ePAT, out mixedAnswers, this.m_oNumericDisplayParameters);
+            sValue = PropControlHelper.GetDimensionAnswerString(oD, this.sMixedAnswerLabel, true, lValues, ref ePAT, ref mixedAnswers, this.m_oNumericDisplayParameters);
 
             if (!mixedAnswers)
             {
@@ -2618,7 +2619,7 @@ namespace WeltaRia.DEC
             PropAttributeType ePAT = PropAttributeType.Unspecified;
             ArrayList lValues = new ArrayList();
             bool mixedAnswers = false;
-            sValue = PropControlHelper.GetQuestionAnswerString(oQ, this.sMixedAnswerLabel, true, lValues, out ePAT, out mixedAnswers, this.m_oNumericDisplayParameters);
+            sValue = PropControlHelper.GetQuestionAnswerString(oQ, this.sMixedAnswerLabel, true, lValues, ref ePAT, ref mixedAnswers, this.m_oNumericDisplayParameters);
 
             if (!mixedAnswers)
             {
@@ -2968,7 +2969,7 @@ namespace WeltaRia.DEC
                     try
                     {
                         bool bGrillesOut = false;
-                        BusinessLogicQandA.CommonPropChanged(oCPCP, this.m_oNumericDisplayParameters, out bGrillesOut, AnsweredBy.System);
+                        BusinessLogicQandA.CommonPropChanged(oCPCP, this.m_oNumericDisplayParameters, ref bGrillesOut, AnsweredBy.System);
                         if (oWGQT.oType == WindowCommonEnum.AllWS)
                         {
                             // Only the "apply to all windowsets" property changes the static flag.
@@ -3134,11 +3135,11 @@ namespace WeltaRia.DEC
                             {
                                 if (oPCI.Expanded)
                                 {
-                                    qGroup.CurrentState = ExpandedState.EXPANDED;
+                                    qGroup.CurrentState = ExpandedState.Expanded;
                                 }
                                 else
                                 {
-                                    qGroup.CurrentState = ExpandedState.COLLAPSED;
+                                    qGroup.CurrentState = ExpandedState.Collapsed;
                                 }
                             }
                         }

@@ -6,6 +6,7 @@
     using System.Windows.Forms;
     using System.Collections.Generic;
     using DorroTo.PropControl;
+    using PropControlResources = DorroTo.PropControl.PropControlResources;
     using WeltaRia.UI;
     using WeltaRia.BusinessLogic;
     using ZALDETIA.CommonLibrary.PerformanceData;
@@ -917,7 +918,7 @@ namespace WeltaRia.DEC
                 oContainingCat.AddSubCategory(oCoordinatesPCI);
                 oCoordinatesPCI.Expanded = false;
                 AddDrawingCoordinateQuestion(oWG, oWS, oCoordinatesPCI, "StartX", oWS.StartX.ToString(), !oWS.XOffSetOverRide, WindowSetQuestionEnum.StartX, false, StaticPropIDs);
-                AddDrawingCoordinateQuestion(oWG, oWS, oCoordinatesPCI, "StartX Override", oWS.XOffSetOverRide.ToString(), false, WindowSetQuestionEnum.StartXOverride, true, StaticPropIDs);
+                AddDrawingCoordinateQuestion(oWG, oWS, oCoordinatesPCI, "StartX Override", oWS.XOffSetOverRide.ToString(), false, WindowSetQuestionEnum.StartXOverRide, true, StaticPropIDs);
             }
 
             if (oWS.ShowStartYInDec)
@@ -926,7 +927,7 @@ namespace WeltaRia.DEC
                 oContainingCat.AddSubCategory(oCoordinatesPCI);
                 oCoordinatesPCI.Expanded = false;
                 AddDrawingCoordinateQuestion(oWG, oWS, oCoordinatesPCI, "StartY", oWS.StartY.ToString(), !oWS.YOffSetOverRide, WindowSetQuestionEnum.StartY, false, StaticPropIDs);
-                AddDrawingCoordinateQuestion(oWG, oWS, oCoordinatesPCI, "StartY Override", oWS.YOffSetOverRide.ToString(), false, WindowSetQuestionEnum.StartYOverride, true, StaticPropIDs);
+                AddDrawingCoordinateQuestion(oWG, oWS, oCoordinatesPCI, "StartY Override", oWS.YOffSetOverRide.ToString(), false, WindowSetQuestionEnum.StartYOverRide, true, StaticPropIDs);
             }
         }
 
@@ -2274,7 +2275,7 @@ namespace WeltaRia.DEC
             //fill alternate values
             string sAlternateValue = null;
             AdditionalAttribute[] oAlternateAttributes = null;
-            m_oBusinessLogicWrapping.GetAlternateAttributes(this.oWG, oQuestionItem.Attribute, mullIndex, oQ, ref sAlternateValue, ref oAlternateAttributes);
+            m_oBusinessLogicWrapping.GetAlternateAttributes(this.oWG, oQuestionItem.Attribute, mullIndex, oQ, out sAlternateValue, out oAlternateAttributes);
             if (sAlternateValue != null)
             {
                 oQuestionItem.AlternateAttributeValue = sAlternateValue;
@@ -2839,7 +2840,7 @@ namespace WeltaRia.DEC
                         string sComment = null;
                         // On success the business rules may return a reworded comment, which
                         // replaces the typed answer in the event args.
-                        bTriggerChange = m_oBusinessLogicWrapping.SetLineItemComment(oWG, GetMullGroupIndex(oWG.mullWindowGroups, oWrapTag.gMullWindowGroupID), e.Answer.ToString(), ref sComment);
+                        bTriggerChange = m_oBusinessLogicWrapping.SetLineItemComment(oWG, GetMullGroupIndex(oWG.mullWindowGroups, oWrapTag.gMullWindowGroupID), e.Answer.ToString(), out sComment);
                         if (bTriggerChange)
                         {
                             e.Answer = sComment;

@@ -9,7 +9,6 @@ using WeltaRia.Data;
 using WeltaRia.BusinessLogic;
 using WeltaRia.BusinessLogic.Resources;     // added for bug 1599 to localize strings
 using WeltaRia.UI;
-using WeltaRia.CommonUI;
 
 namespace WeltaRia.DEC
 {
@@ -139,8 +138,8 @@ namespace WeltaRia.DEC
 				{
 					ArrayList alHorzMullUnits = new ArrayList();
 					ArrayList alVertMullUnits = new ArrayList();
-					alHorzMullUnits.Add(MullOrientations.HORIZONTAL);
-					alVertMullUnits.Add(MullOrientations.VERTICAL);
+					alHorzMullUnits.Add(MullOrientations.Horizontal);
+					alVertMullUnits.Add(MullOrientations.Vertical);
 					this.m_oHorzMullControl = new WindowsetMullControlA();
 					this.m_oHorzMullControl.Initialize(oWG, NumericDisplayParameters, appConfig, alHorzMullUnits, HideTabs);
 					this.m_oHorzMullControl.PropertyChanged +=new WindowsetMullControlA.OnPropertyChangeHandler(OnPropertyChanged);
@@ -162,8 +161,8 @@ namespace WeltaRia.DEC
 					// no vertical tab, TAB_INDEX_VMULL is -1 and mulls are found only through
 					// m_oHorzMullControl.
 					ArrayList alMullUnits = new ArrayList();
-					alMullUnits.Add(MullOrientations.HORIZONTAL);
-					alMullUnits.Add(MullOrientations.VERTICAL);
+					alMullUnits.Add(MullOrientations.Horizontal);
+					alMullUnits.Add(MullOrientations.Vertical);
 					this.m_oHorzMullControl = new WindowsetMullControlA();
 					this.m_oHorzMullControl.Initialize(oWG, NumericDisplayParameters, appConfig, alMullUnits, HideTabs);
 					this.m_oHorzMullControl.PropertyChanged +=new WindowsetMullControlA.OnPropertyChangeHandler(OnPropertyChanged);

@@ -936,7 +936,7 @@ namespace WeltaRia.DEC
 					}
 				}
 
-				Answer oA = UI.PropControlHelper.GetPropChangedAnswer(e);
+				PropChangedAnswer oA = UI.PropControlHelper.GetPropChangedAnswer(e);
 
 				BusinessLogic.WindowsetPropChangedParams oWindowsetPropChangedParams;
 

@@ -12,14 +12,11 @@ using WeltaRia;
 using ZALDETIA.CommonLibrary;
 using DorroTo.RenderControl;
 using DorroTo.RenderControl.Primes;
-using ZALDETIA.CommonUI.CommonLimitationForm;
-using WeltaRia.XmlDiffPatch;
 using WeltaRia.BusinessLogic;
 using WeltaRia.Data;
 using WeltaRia.CommonQAManagement;
-using WeltaRia.ZALRAZO.ZALRAZOResources;
 
-namespace WeltaRia.ZALRAZO
+namespace WeltaRia.DEC
 {
 	/// <summary>
 	/// Dialog for setting up a window group and picking a unit type. On Next it builds a single
@@ -68,8 +65,8 @@ namespace WeltaRia.ZALRAZO
 			System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(SGConfigureShape));
 			this.btnNext = new System.Windows.Forms.Button();
 			this.cboUnitTypes = new System.Windows.Forms.ComboBox();
-			this.drawControl1 = new WeltaRia.ZALRAZO.DrawControl();
-			this.windowsetControl1 = new WeltaRia.ZALRAZO.WindowsetControl();
+			this.drawControl1 = new WeltaRia.DEC.DrawControl();
+			this.windowsetControl1 = new WeltaRia.DEC.WindowsetControl();
 			this.label1 = new System.Windows.Forms.Label();
 			this.SuspendLayout();
 			// 
@@ -150,7 +147,7 @@ namespace WeltaRia.ZALRAZO
 			oWG = WG;
 
 			windowsetControl1.Initialize(oWG, DA, new NumericDisplayParameters(ManufacturerMeasurementTypes.Decimal, 
-			                                                                   ManufacturerMeasurementTypes.Decimal,CommonFunctions.GetTolerance(MeasurementTypesFractionTolerance.ThirtySecond)),
+			                                                                   ManufacturerMeasurementTypes.Decimal,CommonFunctions.GetTolerance(MeasurementTypesFractionTolerance.ThirtyTwo)),
 			                             appConfig, false, false, null);
 
 			drawControl1.Initialize(oWG);

@@ -5,14 +5,16 @@ using System.ComponentModel;
 using System.Data;
 using System.Windows.Forms;
 using System.Data.SqlClient;
+using SortOrder = System.Windows.Forms.SortOrder;
 using System.Data.OleDb;
 using System.IO;
 
 using WeltaRia;
 using ZALDETIA.CommonLibrary;
 using DorroTo.RenderControl;
-using WeltaRia.ZALRAZO.ZALRAZOResources;
-namespace WeltaRia.ZALRAZO
+using ZALRAZOResources = WeltaRia.DEC.DECResources;
+using Message = System.Windows.Forms.Message;
+namespace WeltaRia.DEC
 {
 	/// <summary>
 	/// Browses and edits SG tables in the local or remote database. The message filter puts a
@@ -637,8 +639,6 @@ namespace WeltaRia.ZALRAZO
 				case DataGrid.HitTestType.None:
 				case DataGrid.HitTestType.ColumnHeader:
 				case DataGrid.HitTestType.Caption:
-				case DataGrid.HitTestType.Expander:
-				case DataGrid.HitTestType.PropertyDescriptor:
 					break;
 			}
 		}

@@ -3,17 +3,10 @@ using System.Collections;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
-using ZALDETIA.Utilities;
-using ZALDETIA.Services;
-using ZALDETIA.DataAccess;
-using ZALDETIA.DataAccessInterface;
-using ZALDETIA.UserInterfaceLibrary;
-using ZALDETIA.COMAccessLibrary;
 using WeltaRia;
 using DorroTo.PropControl;
-using ZALDETIA.Wrap;
 
-namespace WeltaRia.ZALRAZO
+namespace WeltaRia.DEC
 {
 	/// <summary>
 	/// Edits the groove held in SourceGroove. It shows its type, an optional metal material and the

@@ -8,7 +8,7 @@ using System.Drawing.Drawing2D;
 
 using System.Data;
 
-using WeltaRia.ZALRAZO.ZALRAZOResources;
+using ZALRAZOResources = WeltaRia.DEC.DECResources;
 using WeltaRia;
 using WeltaRia.Data;
 using DorroTo.PropControl;
@@ -17,7 +17,7 @@ using DorroTo.RenderControl.DrawDXF;
 using DorroTo.RenderControl;
 using ZALDETIA.CommonLibrary;
 
-namespace WeltaRia.ZALRAZO
+namespace WeltaRia.DEC
 {
 	public class SGHelper
 	{
@@ -41,7 +41,7 @@ namespace WeltaRia.ZALRAZO
 		#region Data
 
 		public static AStainedGlass oSG = null;
-		public static Controls.RenderControl.RenderControl oRD = null;
+		public static DorroTo.RenderControl.RenderControl oRD = null;
 		public static IDataAccess oDA = null;
 		public static IDataAccess oLocalDA = null;
 		public static IDataAccess oSaveDA = null;
@@ -687,7 +687,7 @@ namespace WeltaRia.ZALRAZO
 				catch
 				{
 					if(oDA != null && oDA.DebugMode)
-						{ MessageBox.Show(WeltaRia.ZALRAZO.ZALRAZOResources.Strings.ErrorExpectedWhenGrainDirectionSelected); }
+						{ MessageBox.Show(ZALRAZOResources.Strings.ErrorExpectedWhenGrainDirectionSelected); }
 				}
 			}
 		}

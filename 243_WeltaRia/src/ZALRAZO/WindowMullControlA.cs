@@ -5,7 +5,7 @@ using WeltaRia.UI;
 using System.Windows.Forms;
 using WeltaRia;
 
-namespace WeltaRia.ZALRAZO
+namespace WeltaRia.DEC
 {
     public class WindowMullControlA : System.Windows.Forms.UserControl
 	{

@@ -5,11 +5,11 @@ using System.Windows.Forms;
 
 using WeltaRia;
 using WeltaRia.Data;
-using WeltaRia.Wrap;
 using CommonUI = WeltaRia.UI;
 using CommonLibrary = ZALDETIA.CommonLibrary;
 
-namespace WeltaRia.ZALRAZO
+using WeltaRia.Wrap;
+namespace WeltaRia.DEC
 {
 	/// <summary>
 	/// Parent of all Windowset controls, encapsulates tabs.

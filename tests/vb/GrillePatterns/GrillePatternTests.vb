@@ -147,7 +147,10 @@ Public Class GrillePatternTests
         Dim lines As New List(Of String)
         For Each layer As DorroTo.RenderControl.Primes.LayerContainer In wrap.oPC.oLayers
             For Each dl In layer.oPrimes.OfType(Of DorroTo.RenderControl.Primes.DrawDimensionLine)()
-                lines.Add(dl.DimensionText & " " & dl.Orientation.ToString())
+                ' the orientation by its value: its enum's aliases make ToString pick any of a value's names
+                Dim orientation = If(dl.Orientation = DorroTo.RenderControl.Primes.DimensionOrientation.Vertical, "Vertical",
+                    If(dl.Orientation = DorroTo.RenderControl.Primes.DimensionOrientation.Horizontal, "Horizontal", CInt(dl.Orientation).ToString()))
+                lines.Add(dl.DimensionText & " " & orientation)
             Next
         Next
         Return lines.ToArray()

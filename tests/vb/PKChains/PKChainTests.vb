@@ -20,7 +20,7 @@ Public Class PKChainTests
     End Function
 
     ''' <summary>The PK library class of that id, created by the configurator's class factory, with the data layer it is given.</summary>
-    Private Shared Function LoadPK(id As Integer, className As String) As Object
+    Friend Shared Function LoadPK(id As Integer, className As String) As Object
         ' the configurator's domain resolves the libraries a chain references (PK1, PK200, WeltaRia.PKLibrary, ...) with
         ' its own resolver, here over the PK folder's library\
         Static resolver As New WindowAndDoorConfiguratorAssemblyResolver(PKFolder(), New List(Of String) From {"library"})

@@ -288,7 +288,7 @@ namespace WeltaRia.WarmStart
 													//AfterConvertingToLIM,
 													null,
 													//Additionaldesc,
-													Strings.SpecialDescription,
+													WeltaRia.DECGraphic.DecGraphicResources.Strings.SpecialDescription,
 													//iQty,
 													1,
 													//eInitialConfigurationMethod,

@@ -1516,7 +1516,7 @@ namespace WeltaRia.DaltaRix
             string l = my.Location;
 
             //Strip off the dll name from the location so that we get the right path.
-            sPath = l.Substring(0, l.LastIndexOf("\\"));
+            sPath = System.IO.Path.GetDirectoryName(l);
 
             //Attach on the first part of the sub path
             if (Path != null

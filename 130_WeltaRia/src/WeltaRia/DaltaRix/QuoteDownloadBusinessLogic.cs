@@ -37,7 +37,7 @@ namespace WeltaRia.DaltaRix
 
             string sAssemblyDir = string.Empty;
             string sAssemblyFileName = typeof(DaltaRix.UploadQuoteToServerShared).Assembly.Location;
-            sAssemblyDir = sAssemblyFileName.Substring(0, sAssemblyFileName.LastIndexOf("\\"));
+            sAssemblyDir = System.IO.Path.GetDirectoryName(sAssemblyFileName);
             m_oLog = new WeltaRia.Log.LogUtility(sAssemblyDir, "QuoteDownload.log", false, 14);
         }
 

@@ -39,9 +39,8 @@ namespace WeltaRia.DaltaRix
 
 			// Due to a problem with some systems, it has become necessary to place the log file directly where the assembly is running
 			string fullPath = typeof(UploadQuoteToServerShared).Assembly.Location;
-			// The log file goes in the folder that holds this assembly. This requires a
-			// Windows-style path containing a backslash.
-			strLUPath = fullPath.Substring(0, fullPath.LastIndexOf("\\"));
+			// The log file goes in the folder that holds this assembly.
+			strLUPath = System.IO.Path.GetDirectoryName(fullPath);
 
 			m_oLU = new LogUtility(strLUPath, "MessagesUQT.log", false, 14);
 			BeforeQuoteUpload = beforeQuoteUpload;

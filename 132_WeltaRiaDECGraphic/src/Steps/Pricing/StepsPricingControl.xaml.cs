@@ -1,8 +1,4 @@
-using ApplicationObject;
 using WeltaRia.BusinessLogic;
-using CommonLibrary;
-using ConfiguratorBusinessLogic;
-using ParadigmPlusAppConfig;
 using System;
 using System.Collections.Generic;
 using System.ComponentModel;
@@ -13,8 +9,6 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.NameValue;
 using WeltaRia.DECGraphic.DecGraphicResources;
 using ZALDETIA.User;
-using DataAccessInterface;
-using PartsClassLibrary;
 
 namespace WeltaRia.DECGraphic.Steps.Pricing
 {
@@ -56,7 +50,7 @@ namespace WeltaRia.DECGraphic.Steps.Pricing
         /// <param name="appConfig">The configurator application configuration.</param>
         /// <param name="appObject">The configurator application object.</param>
         /// <param name="currentState">The current configurator state used to determine how to compute the pricing.</param>
-        public void UpdatePrice(AWindowGroup windowGroup, ParadigmPlusAppConfig.ParadigmPlusAppConfig appConfig, ConfiguratorAppObject appObject, CurrentConfiguratorState currentState)
+        public void UpdatePrice(AWindowGroup windowGroup, ParadigmPlusAppConfig appConfig, ConfiguratorAppObject appObject, CurrentConfiguratorState currentState)
         {
             // The security check and caption run once; a user change after the first call is not
             // picked up.
@@ -183,7 +177,7 @@ namespace WeltaRia.DECGraphic.Steps.Pricing
                 string message = string.Format(Strings.PromotionSaving, pricingOutput.TotalSavings.ToString("c"));
                 // An end date equal to the small-datetime maximum means no end, so the message
                 // without a date is used.
-                if (pricingOutput.PromotionEndDate != CommonLibrary.DateTimeExtensions.MaxValueForSmallDateTime(pricingOutput.PromotionEndDate))
+                if (pricingOutput.PromotionEndDate != ZALDETIA.CommonLibrary.DateTimeExtensions.MaxValueForSmallDateTime(pricingOutput.PromotionEndDate))
                 {
                     message = string.Format(Strings.PromotionSavingUntil, pricingOutput.TotalSavings.ToString("c"), pricingOutput.PromotionEndDate.ToShortDateString());
                 }
@@ -342,7 +336,7 @@ namespace WeltaRia.DECGraphic.Steps.Pricing
             }
 
             // The total counts every modifier, even those hidden from this user below.
-            totalListPrice.TotalListPrice += common.PricingModifiers.TotalValue();
+            totalListPrice.TotalListPrice += ZALDETIA.CommonLibrary.Pricing.TotalValue(common.PricingModifiers);
 
             //Catalogued parts
             foreach (clsNameValueVisible property in common.PricingModifiers)

@@ -1,24 +1,6 @@
-using ApplicationObject;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonUI.Converters;
-using ZALDETIA.CommonUI.DocumentManagement;
-using ZALDETIA.CommonUI.SharedServices;
 using WeltaRia.BusinessLogic;
 using WeltaRia.CommonUI;
-using WeltaRia.Communication;
-using WeltaRia.Communication.Presentation;
-using WeltaRia.Configurator.BusinessLogic;
-using WeltaRia.DECGraphic.GroupLabel;
-using WeltaRia.DECGraphic.UIFramework;
-using WeltaRia.ErrorHandling;
-using WeltaRia.PresentationData;
-using WeltaRia.PresentationData.Graphics;
-using WeltaRia.PricingResult;
-using WeltaRia.Resource.Editing;
-using WeltaRia.Translator;
-using ZALDETIA.Services.ParadigmPlus;
-using ZALDETIA.Services.ParadigmPlus.DTO;
-using ZALDETIA.Subscription;
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -32,6 +14,7 @@ using System.Collections.ObjectModel;
 
 namespace WeltaRia.DECGraphic.Steps.Questions
 {
+    using Point = System.Windows.Point;
     public partial class StepsDiffersMultiChoiceUnitWithAnswer : System.Windows.Controls.UserControl
     {
         #region Variables
@@ -88,7 +71,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
                                                       QuestionSectionInformation productSelectionSection,
                                                       StepsQuestionDisplayType displayType,
                                                       Collection<System.Windows.ResourceDictionary> mergedDictionary,
-                                                      CommonLibrary.Quotation.clsQuotation clonedQuote,
+                                                      ZALDETIA.CommonLibrary.Quotation.clsQuotation clonedQuote,
                                                       CustomerPricingOutput currentCustomerPricing,
                                                       DimensionList tipToTipDimensionList,
                                                       WindowGroupCloneSnapshot windowGroupCloneSnapshot,

@@ -1,5 +1,4 @@
 using WeltaRia.BusinessLogic;
-using WeltaRia.DECGraphic.Controls;
 using WeltaRia.DECGraphic.DecGraphicResources;
 using System;
 using System.Collections.Generic;
@@ -8,8 +7,6 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
-using WeltaRia.DataAccess;
-using ZALDETIA.Framework.WPF;
 
 namespace WeltaRia.DECGraphic.Steps.Questions
 {
@@ -122,7 +119,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
 
             // Hidden rather than Collapsed, so the icon column keeps its width whether or not the
             // marker shows.
-            if (!_currentQuestion.IsLocked && _currentQuestion.StopType == CommonLibrary.StopTypeEnum.Hard)
+            if (!_currentQuestion.IsLocked && _currentQuestion.StopType == ZALDETIA.CommonLibrary.StopTypeEnum.Hard)
             {
                 imageHardStop.Visibility = Visibility.Visible;
             }

@@ -1,6 +1,4 @@
-using ZALDETIA.Framework.WPF;
 using WeltaRia.BusinessLogic;
-using WeltaRia.DataAccess;
 using WeltaRia.DECGraphic.DecGraphicResources;
 using System;
 using System.Collections.Generic;
@@ -85,7 +83,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
             _unitIDsToDisplay = unitIDsToDisplay;
 
 
-            bool questionIsProductLabel = _currentQuestion.QuestionClass == QuestionClassNameEnum.ProductLabel;
+            bool questionIsProductLabel = _currentQuestion.QuestionClass == WeltaRia.BusinessLogic.QuestionClass.ProductLabel;
 
             //Only text entry questions have the ObscureAnswer property.
             if (_currentQuestion.Question != null)
@@ -106,7 +104,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
             // of zero or less counts as unset.
             int maxLength = int.MaxValue;
             //use room max length configured in config app
-            if (_currentQuestion.QuestionClass == QuestionClassNameEnum.Room &&
+            if (_currentQuestion.QuestionClass == WeltaRia.BusinessLogic.QuestionClass.RoomComment &&
                 _configInfo.ConfiguratorAppConfig.CommentRoomFieldLength > 0)
             {
                 maxLength = _configInfo.ConfiguratorAppConfig.CommentRoomFieldLength;
@@ -162,7 +160,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
 
             // A locked question never shows the hard-stop marker. Hidden, unlike Collapsed, keeps
             // its space so rows stay aligned.
-            if (isUnlockedQuestion && _currentQuestion.StopType == CommonLibrary.StopTypeEnum.Hard)
+            if (isUnlockedQuestion && _currentQuestion.StopType == ZALDETIA.CommonLibrary.StopTypeEnum.Hard)
             {
                 imageHardStop.Visibility = Visibility.Visible;                
             }

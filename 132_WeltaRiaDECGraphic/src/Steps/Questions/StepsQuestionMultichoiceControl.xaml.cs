@@ -13,12 +13,11 @@ using WeltaRia.Data;
 using System.Threading;
 using ZALDETIA.CommonLibrary;
 using WeltaRia.DECGraphic.DecGraphicResources;
-using WeltaRia.DECGraphic.Common.AnimationController;
 using ZALDETIA.CommonLibrary.Quotation;
-using WeltaRia.ImageProcessing;
 
 namespace WeltaRia.DECGraphic.Steps.Questions
 {
+    using Point = System.Windows.Point;
   /// <summary>
   /// Interaction logic for StepsQuestionMultichoiceControl.xaml
   /// </summary>
@@ -108,7 +107,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
     /// The control will generate the answers if they are not supplied
     /// </summary>
     public void RefreshQuestionAnswers(QuestionInformation question, List<BaseAnswerControlWPF> newAnswers, bool loadImages, 
-      CommonLibrary.Quotation.clsQuotation clonedQuote, CustomerPricingOutput currentCustomerPricing, DimensionList tipToTipDimensionList, 
+      ZALDETIA.CommonLibrary.Quotation.clsQuotation clonedQuote, CustomerPricingOutput currentCustomerPricing, DimensionList tipToTipDimensionList, 
       WindowGroupCloneSnapshot windowGroupCloneSnapshot, IAppDataAccess clonedDataAccess, bool doPriceDiffs, List<Guid> selectedImageIDs,
       List<QuestionSectionInformation> questionSections)
     {

@@ -7,9 +7,7 @@ using System.Linq;
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;
-using WeltaRia.DataAccess;
 
-using ZALDETIA.Framework.WPF;
 
 namespace WeltaRia.DECGraphic.Steps.Questions
 {
@@ -105,7 +103,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
 
 
 
-            if (!_currentQuestion.IsLocked && _currentQuestion.StopType == CommonLibrary.StopTypeEnum.Hard)
+            if (!_currentQuestion.IsLocked && _currentQuestion.StopType == ZALDETIA.CommonLibrary.StopTypeEnum.Hard)
             {
                 imageHardStop.Visibility = Visibility.Visible;
             }

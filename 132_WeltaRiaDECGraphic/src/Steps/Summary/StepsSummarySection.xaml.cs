@@ -64,7 +64,7 @@ namespace WeltaRia.DECGraphic.Steps.Summary
                 StepsSummaryQuestion summaryQuestion = new StepsSummaryQuestion(this.Resources.MergedDictionaries);
                 // The text shown for each sub-question comes from DiffersVisualIndicator, not
                 // QuestionText.
-                summaryQuestion.Initialize(question.DiffersVisualIndicator, question.AnswerText, hideSeparator, true, question.StopType == CommonLibrary.StopTypeEnum.HardStop);
+                summaryQuestion.Initialize(question.DiffersVisualIndicator, question.AnswerText, hideSeparator, true, question.StopType == ZALDETIA.CommonLibrary.StopTypeEnum.HardStop);
                 this.stackPanelSummarySection.Children.Add(summaryQuestion);
 
                 // Only the first sub-question omits its separator.
@@ -107,7 +107,7 @@ namespace WeltaRia.DECGraphic.Steps.Summary
                         else
                         {
                              StepsSummaryQuestion summaryQuestion = new StepsSummaryQuestion(this.Resources.MergedDictionaries);
-                            summaryQuestion.Initialize(question.QuestionText, question.AnswerText, hideSeparator, false, question.StopType == CommonLibrary.StopTypeEnum.HardStop);
+                            summaryQuestion.Initialize(question.QuestionText, question.AnswerText, hideSeparator, false, question.StopType == ZALDETIA.CommonLibrary.StopTypeEnum.HardStop);
                             this.stackPanelSummarySection.Children.Add(summaryQuestion);
                             hideSeparator = false;
                         }

@@ -1,0 +1,363 @@
+// The stand-in's answers to the dealer's server jobs (QuoteService.asmx and the quote calls of SecureServices.asmx): save
+// a quote to the server and download it, order, certify, lead time and booking, the server's messages, the archive
+// restore, the quote search, the support files and the PK download list. The server keeps what it is sent and answers
+// from it; it decides no business rule: an order, certify, lead time or booking request is accepted, and the answer
+// carries the status it moves the quote to and the quote's own values.
+// In SERVERFOLDER, optional: pkversions.xml: the PK versions offered (an ArrayOfPKVersionInfo, one PKVersionInfo a
+// version: ConfiguratorID, Version, VersionID, ReleaseDate, PKType, ...). Written here: quotes/QUOTEID/quote.xml: the quote
+// as the client serializes it, with the quote number (given in the order quotes come in), the time it last changed on
+// the server and its status as the server set them; quotes/QUOTEID/lines/LINEID.zip: each line as the client sent it
+// (zipped serialization); quotes/QUOTEID/imports.txt: the users and machines that downloaded it ("userid machineid" a
+// line); quotes/QUOTEID/children.txt: its number of child quotes; messages/USERID/MESSAGEID.xml: the messages waiting for
+// a user (the answer to an order, certify, lead time or booking request, an archived quote to download), until the
+// client deletes them; support/UPLOADID: the support files a user sent (zipped, in base 64); uploads.log: what the
+// upload thread reports of its runs.
+// A list argument arrives with its items' texts run together (Program reads each argument as text), so the chunk keys
+// this server gives out are of one width, KeyWidth digits, and a list of ids is read 36 characters an id.
+using System;
+using System.Collections.Generic;
+using System.Globalization;
+using System.IO;
+using System.IO.Compression;
+using System.Linq;
+using System.Text;
+using System.Xml.Linq;
+using WeltaRia.WebCommon;
+
+namespace AutoloaderServices
+{
+    public static partial class Program
+    {
+        private const int KeyWidth = 10;
+        private static long s_lNextKey = 1000000000;
+        // The chunks a client sends before the call that stores them, by key; the packages prepared for a download, by id.
+        private static readonly Dictionary<long, byte[]> s_oChunks = new Dictionary<long, byte[]>();
+        private static readonly Dictionary<Guid, byte[]> s_oPackages = new Dictionary<Guid, byte[]>();
+
+        // The quote statuses the answers move a quote to (the client's QuoteStatus numbers).
+        private const int Certified = 2, Ordered = 4, Booked = 24;
+
+        private static void AddServerJobHandlers()
+        {
+            Handlers.Add("IsQuoteLocked", a => new object[] { "Success", "LockedStatus", 0 });
+            Handlers.Add("UnlockQuote", a => new object[] { "Success" });
+            Handlers.Add("SeperateCallsForEachLine", a => new object[] { true });
+            Handlers.Add("GetQuoteLastUpdated", a => new object[] { "Success", "QuoteLastUpdated", ServerTime(QuoteField(new Guid(a["QuoteID"]), "lastserverupdate")) });
+            // The lines the client holds take in every line the server holds of the quote.
+            Handlers.Add("ValidateLineItemMasterIDs", a => {
+                HashSet<Guid> oClient = new HashSet<Guid>(Ids(a.ContainsKey("LineItemMasterIDs") ? a["LineItemMasterIDs"] : ""));
+                return new object[] { "Success", "Valid", LineFiles(new Guid(a["QuoteID"])).Where(f => !LineDeleted(f)).All(f => oClient.Contains(LineId(f))) }; });
+            // A chunk of a quote, a line or the support files (Help > Support > Send files, kept in support/, a file an upload).
+            Handlers.Add("InsertCompressedMessagesNQuotes3", a => {
+                long lKey = s_lNextKey++;
+                s_oChunks[lKey] = Convert.FromBase64String(a["chunkData"]);
+                if (a["type"] == "SupportInfo")
+                {
+                    Directory.CreateDirectory(Path.Combine(s_sFolder, "support"));
+                    using (Stream oFile = File.Open(Path.Combine(s_sFolder, "support", new Guid(a["tableID"]).ToString()), FileMode.Append))
+                        oFile.Write(s_oChunks[lKey], 0, s_oChunks[lKey].Length);
+                }
+                return new object[] { "Success", "key", lKey }; });
+            // The PK versions the server offers for a configurator: those of pkversions.xml (an ArrayOfPKVersionInfo).
+            Handlers.Add("GetServerPKInfo", a => new object[] { "Success", "sXML", Compressed(new XElement("ArrayOfPKVersionInfo",
+                XElement.Parse(ServerData("pkversions.xml", "<ArrayOfPKVersionInfo />")).Elements()
+                    .Where(v => new Guid((string)v.Element("ConfiguratorID")) == new Guid(a["ConfiguratorID"]))).ToString()) });
+            // The quote search (a FieldCollection): the quotes held whose fields have the values asked for, each a row of the
+            // quote's ID and the fields asked for with the quote's values.
+            Handlers.Add("DoAdvanceSearchBinary2", a => {
+                XElement[] aFields = XElement.Parse(Encoding.UTF8.GetString(Convert.FromBase64String(a["arySearchFccSerialization"])))
+                    .Element("FieldsList").Elements("Field").ToArray();
+                string sQuotes = Path.Combine(s_sFolder, "quotes");
+                XElement[] aQuotes = (Directory.Exists(sQuotes) ? Directory.GetFiles(sQuotes, "quote.xml", SearchOption.AllDirectories) : new string[0])
+                    .Select(f => XElement.Load(f)).Where(q => aFields.All(f => string.IsNullOrEmpty((string)f.Element("Value")) ||
+                        string.Equals(SearchValue(q, (string)f.Element("FieldName")), ((string)f.Element("Value")).Trim(), StringComparison.OrdinalIgnoreCase))).ToArray();
+                XElement oResult = new XElement("SearchResult", new XElement("SearchResultList", aQuotes.Select(q => new XElement("FieldCollection",
+                    new XElement("FieldsList", new[] { "QuoteID" }.Concat(aFields.Select(f => (string)f.Element("FieldName"))).Select(n =>
+                        new XElement("Field", new XElement("FieldName", n), new XElement("Value", SearchValue(q, n)))))))));
+                return new object[] { Encoding.UTF8.GetBytes(oResult.ToString()) }; });
+            Handlers.Add("SaveCompressedLinesToServer", SaveLines);
+            // A quote saved: it gets its number if it has none, and the time it changed.
+            foreach (string sMethod in new[] { "SaveCompressedQuoteToServer3", "SaveCompressedQuoteToServer4" })
+                Handlers.Add(sMethod, a => {
+                    XElement oQuote = StoreQuote(a["arKeys"], new Guid(a["quoteID"]), null, DateTime.Now);
+                    return new object[] { "Success", "sXML", Compressed(Reply("quoteserversave", oQuote, "The quote has been saved.", null).ToString()) }; });
+            // An order, certify or booking request: stored as sent, answered as pending; the status it moves to comes as a message.
+            Handlers.Add("CompressedQuoteOrder3", a => Request(a, "newlocks", "QuotationID", "order", "orderpending", "order", Ordered, "The order has been placed."));
+            Handlers.Add("CompressedQuoteCertify3", a => Request(a, "arrQuoteChunkIDList", "QuotationID", "certify", "certifypending", "certify", Certified, "The quote has been sent for certification."));
+            Handlers.Add("CompressedQuoteBook3", a => Request(a, "arKeys", "quoteID", "booking", "bookingpending", "booking", Booked, "The booking has been placed."));
+            // A lead time request: its lines' own lead times come back as a message.
+            Handlers.Add("CompressedQuoteLeadTime2", a => {
+                Guid gQuote = new Guid(a["QuotationID"]);
+                XElement oQuote = StoreQuote(a["arrQuoteChunkIDList"], gQuote, null, DateTime.Now);
+                XElement oLines = new XElement("lineitemmasters", LineFiles(gQuote).Select(f => new XElement("lineitemmaster", new XElement("lineitems",
+                    LineXml(f).Descendants("lineitem").Where(i => Value(i, "id") != null).Select(i => new XElement("lineitem",
+                        new XAttribute("id", Value(i, "id")), new XAttribute("leadtime", Value(i, "leadtime") ?? "0"),
+                        new XAttribute("purchasingleadtime", Value(i, "purchasingleadtime") ?? "0")))))));
+                PostMessage(a, "leadtime", new XElement("ZALDETIAMessage", new XAttribute("type", "leadtime"),
+                    new XElement("messagedata", new XElement("quoteid", gQuote), oLines)));
+                return new object[] { "Success", "leadtime", Compressed(Reply("leadtimeack", oQuote, "The lead time has been requested.", null).ToString()) }; });
+            // A download: the quote, then each line asked for, each a package of one chunk.
+            Handlers.Add("InitializeQuotePackageKeepLock3", a => {
+                Guid gQuote = new Guid(a["quoteID"]);
+                if (!File.Exists(QuoteFile(gQuote)))
+                    return new object[] { "DataNotFoundInDatabase", "arKeys", new XElement[0], "sErrorXML", "", "ReturnLineItemMasterIDs", new XElement[0] };
+                return new object[] { "Success", "arKeys", GuidList(new[] { Package(ZipText(File.ReadAllText(QuoteFile(gQuote)))) }), "sErrorXML", "",
+                    "ReturnLineItemMasterIDs", GuidList(LineFiles(gQuote).Select(LineId)) }; });
+            Handlers.Add("InitializeLineitemMasterPackage3", a => {
+                string sLine = Path.Combine(QuoteFolder(new Guid(a["QuoteID"])), "lines", new Guid(a["LimID"]) + ".zip");
+                return new object[] { "Success", "chunkid", GuidList(File.Exists(sLine) ? new[] { Package(File.ReadAllBytes(sLine)) } : new Guid[0]), "chunk", "" }; });
+            // The hash codes of the quote's lines, as the client compares them with its own.
+            Handlers.Add("InitializeLineItemMasterHashCodes", a => {
+                Guid gQuote = new Guid(a["quoteID"]);
+                string sList = "<LineItemMasterHashCodeList>" + string.Concat(LineFiles(gQuote).Select(f =>
+                    new LineItemMasterHashCode(LineId(f), (string)LineXml(f).Element("hashcode")).GetSerialization())) + "</LineItemMasterHashCodeList>";
+                return new object[] { "Success", "arKeys", GuidList(LineFiles(gQuote).Any() ? new[] { Package(Convert.FromBase64String(Compressed(sList))) } : new Guid[0]) }; });
+            // The unit configurations and drawings the server holds apart from its lines (with unit configuration hashing on): none,
+            // so a client sends them within its lines.
+            foreach (string sMethod in new[] { "InitializeUnitConfigurationHashCodes", "InitializeUnitDrawingHashCodes" })
+                Handlers.Add(sMethod, a => new object[] { "Success", "arrIdsSent", new XElement[0] });
+            // Whether the quote the server holds has lines not ordered yet: lines, and the quote not ordered.
+            Handlers.Add("GetInfoForQuoteWithNoChangedLines", a => {
+                XElement oParams = XElement.Parse(a["paramsObjectSerialized"]);
+                Guid gQuote = new Guid((string)oParams.Element("quoteid"));
+                oParams.SetElementValue("linesnotordered", (LineFiles(gQuote).Any(f => !LineDeleted(f)) && QuoteField(gQuote, "status") != Ordered.ToString()).ToString());
+                return new object[] { "Success", "paramsObjectSerialized", oParams.ToString() }; });
+            Handlers.Add("GetCompressedQuotePackage", a => {
+                byte[] aPackage;
+                if (!s_oPackages.TryGetValue(new Guid(a["key"]), out aPackage))
+                    return new object[] { "DataNotFoundInDatabase", "quotePackage", "" };
+                s_oPackages.Remove(new Guid(a["key"]));
+                return new object[] { "Success", "quotePackage", Convert.ToBase64String(aPackage) }; });
+            // The number of a quote's child quotes (quotes/QUOTEID/children.txt) and what the upload thread logs of its runs (uploads.log).
+            Handlers.Add("UpdateChildQuoteFlag", a => {
+                File.WriteAllText(Path.Combine(QuoteFolder(new Guid(a["quotationID"])), "children.txt"), a["childQuotesCount"]);
+                return new object[] { "Success" }; });
+            Handlers.Add("SendUploadQuoteLoggingInfo", a => {
+                File.AppendAllText(Path.Combine(s_sFolder, "uploads.log"), a["data"] + Environment.NewLine);
+                return new object[] { "Success", "error", "" }; });
+            // Another user of the server, whose quote a client downloads: the user's record as the login's sync gives it.
+            Handlers.Add("GetUser", a => {
+                string sUser = UserName(new Guid(a["UserID"]));
+                if (sUser == null)
+                    return new object[] { "BadUserID" };
+                object[] aUser = FillUserData(new Dictionary<string, string> { { "UserName", sUser }, { "Password", "" } });
+                return new object[] { aUser[0], "UserData", aUser[2] }; });
+            Handlers.Add("ImportQuote", a => {
+                File.AppendAllText(Path.Combine(QuoteFolder(new Guid(a["QuoteID"])), "imports.txt"), new Guid(a["UserID"]) + " " + new Guid(a["MachineID"]) + Environment.NewLine);
+                return new object[] { "Success" }; });
+            // The user's messages, all in one package; a message is kept until the client deletes it.
+            Handlers.Add("InitializeAllMessagesForUser", a => {
+                string sFolder = Path.Combine(s_sFolder, "messages", new Guid(a["userID"]).ToString());
+                string[] aFiles = Directory.Exists(sFolder) ? Directory.GetFiles(sFolder, "*.xml") : new string[0];
+                return new object[] { "Success", "arKeys", GuidList(aFiles.Length == 0 ? new Guid[0] : new[] { Package(Convert.FromBase64String(Compressed(
+                    new XElement("messages", aFiles.Select(f => XElement.Load(f))).ToString()))) }) }; });
+            Handlers.Add("GetAllCompressedMessagesForUser", a => {
+                object[] aAnswer = Handlers["GetCompressedQuotePackage"](a);
+                aAnswer[1] = "MessagesXML";
+                return aAnswer; });
+            Handlers.Add("DeleteMessage", a => {
+                string sFolder = Path.Combine(s_sFolder, "messages");
+                foreach (string sFile in Directory.Exists(sFolder) ? Directory.GetFiles(sFolder, new Guid(a["messageID"]) + ".xml", SearchOption.AllDirectories) : new string[0])
+                    File.Delete(sFile);
+                return new object[] { "Success" }; });
+            Handlers.Add("GetArchivedQuoteNumber", a => new object[] { "Success", "quoteNumber", QuoteField(new Guid(a["quoteID"]), "userquotenumber") ?? "", "errorMessage", "" });
+            // An archived quote to restore: one the server holds comes back with its number and is sent as a download message.
+            Handlers.Add("AddToRestoreQuoteQueue", a => {
+                Guid[] aHeld = Ids(a.ContainsKey("quoteIDs") ? a["quoteIDs"] : "").Where(q => File.Exists(QuoteFile(q))).ToArray();
+                foreach (Guid gQuote in aHeld)
+                    PostMessage(a, "downloadquote", new XElement("ZALDETIAMessage", new XAttribute("type", "downloadquote"),
+                        new XElement("messagedata", new XElement("usermessage", "The quote has been restored."), new XElement("quoteid", gQuote)), new XElement("archived", "true")));
+                return new object[] { "Success", "quoteInfoList", aHeld.Select(q => new XElement("QuoteInfo", new XElement("QuoteID", q),
+                    new XElement("QuoteNumber", QuoteField(q, "userquotenumber")))).ToArray(), "errorMessage", "" }; });
+        }
+
+        private static string QuoteFolder(Guid gQuote)
+        {
+            string sFolder = Path.Combine(s_sFolder, "quotes", gQuote.ToString());
+            Directory.CreateDirectory(Path.Combine(sFolder, "lines"));
+            return sFolder;
+        }
+
+        private static string QuoteFile(Guid gQuote)
+        {
+            return Path.Combine(s_sFolder, "quotes", gQuote.ToString(), "quote.xml");
+        }
+
+        /// <summary>A field of the stored quote (the Value of its element), null when the server holds no such quote or field.</summary>
+        private static string QuoteField(Guid gQuote, string sField)
+        {
+            return File.Exists(QuoteFile(gQuote)) ? Value(XElement.Load(QuoteFile(gQuote)), sField) : null;
+        }
+
+        /// <summary>The server's time of a quote as the client reads it, the earliest time when the server holds none.</summary>
+        /// <summary>A field as the client serializes most: the Value of its element.</summary>
+        private static string Value(XElement oRecord, string sField)
+        {
+            return (string)oRecord.Elements(sField).Attributes("Value").FirstOrDefault();
+        }
+
+        /// <summary>A quote's value of a search field: the field of that name, in the quote's serialization.</summary>
+        private static string SearchValue(XElement oQuote, string sField)
+        {
+            Dictionary<string, string> oNames = new Dictionary<string, string> { { "quoteid", "id" }, { "quotenumber", "userquotenumber" } };
+            string sName = sField.ToLower();
+            XElement oField = oQuote.Element(oNames.ContainsKey(sName) ? oNames[sName] : sName);
+            return oField == null ? "" : (string)oField.Attribute("Value") ?? oField.Value;
+        }
+
+        private static string ServerTime(string sTime)
+        {
+            return sTime ?? DateTime.MinValue.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture);
+        }
+
+        private static IEnumerable<string> LineFiles(Guid gQuote)
+        {
+            string sFolder = Path.Combine(s_sFolder, "quotes", gQuote.ToString(), "lines");
+            return Directory.Exists(sFolder) ? Directory.GetFiles(sFolder, "*.zip") : new string[0];
+        }
+
+        private static Guid LineId(string sFile)
+        {
+            return new Guid(Path.GetFileNameWithoutExtension(sFile));
+        }
+
+        private static XElement LineXml(string sFile)
+        {
+            return XElement.Parse(UnzipText(File.ReadAllBytes(sFile)));
+        }
+
+        private static bool LineDeleted(string sFile)
+        {
+            return (string)LineXml(sFile).Element("Deleted") == "True";
+        }
+
+        private static IEnumerable<Guid> Ids(string sRunTogether)
+        {
+            return Enumerable.Range(0, sRunTogether.Length / 36).Select(i => new Guid(sRunTogether.Substring(36 * i, 36)));
+        }
+
+        private static IEnumerable<XElement> GuidList(IEnumerable<Guid> oIds)
+        {
+            return oIds.Select(g => new XElement("guid", g)).ToArray();
+        }
+
+        private static Guid Package(byte[] aData)
+        {
+            Guid gKey = Guid.NewGuid();
+            s_oPackages[gKey] = aData;
+            return gKey;
+        }
+
+        /// <summary>The data the chunks of these keys (run together, KeyWidth digits a key) hold, in order; they are used up.</summary>
+        private static byte[] Chunks(string sKeys)
+        {
+            MemoryStream oData = new MemoryStream();
+            for (int i = 0; i + KeyWidth <= sKeys.Length; i += KeyWidth)
+            {
+                long lKey = long.Parse(sKeys.Substring(i, KeyWidth));
+                oData.Write(s_oChunks[lKey], 0, s_oChunks[lKey].Length);
+                s_oChunks.Remove(lKey);
+            }
+            return oData.ToArray();
+        }
+
+        /// <summary>Text as the client zips it: one entry, UTF-8 after its byte order mark.</summary>
+        private static byte[] ZipText(string sText)
+        {
+            MemoryStream oZip = new MemoryStream();
+            using (ZipArchive oArchive = new ZipArchive(oZip, ZipArchiveMode.Create, true))
+            using (Stream oEntry = oArchive.CreateEntry("data").Open())
+            {
+                byte[] aText = new UTF8Encoding(true).GetPreamble().Concat(Encoding.UTF8.GetBytes(sText)).ToArray();
+                oEntry.Write(aText, 0, aText.Length);
+            }
+            return oZip.ToArray();
+        }
+
+        private static string UnzipText(byte[] aZip)
+        {
+            using (ZipArchive oArchive = new ZipArchive(new MemoryStream(aZip)))
+            using (StreamReader oReader = new StreamReader(oArchive.Entries[0].Open(), Encoding.Default, true))
+                return oReader.ReadToEnd();
+        }
+
+        /// <summary>The lines the client sent (its list of each line's chunks, zipped): each kept whole, zipped as it came.</summary>
+        private static object[] SaveLines(Dictionary<string, string> a)
+        {
+            string sLines = Path.Combine(QuoteFolder(new Guid(a["quoteID"])), "lines");
+            foreach (XElement oLine in XElement.Parse(UnzipText(Convert.FromBase64String(a["alList"]))).Elements("LineItemMasterChunkID"))
+                File.WriteAllBytes(Path.Combine(sLines, new Guid((string)oLine.Element("LineItemMasterID")) + ".zip"),
+                    Chunks(string.Concat(oLine.Element("ChunkIDS").Elements().Select(c => long.Parse(c.Value).ToString("D" + KeyWidth)))));
+            return new object[] { "Success", "sXML", Compressed("") };
+        }
+
+        /// <summary>
+        /// The quote of these chunks kept as the server's copy: its number (the one it has, else the next), the server's time
+        /// of the change and, when given, the status the server moved it to.
+        /// </summary>
+        private static XElement StoreQuote(string sKeys, Guid gQuote, int? iStatus, DateTime dtChanged)
+        {
+            XElement oQuote = XElement.Parse(UnzipText(Chunks(sKeys)));
+            string sNumber = QuoteField(gQuote, "userquotenumber") ?? Value(oQuote, "userquotenumber");
+            QuoteFolder(gQuote);
+            if (string.IsNullOrEmpty(sNumber))
+                sNumber = Directory.GetDirectories(Path.Combine(s_sFolder, "quotes")).Length.ToString();
+            SetField(oQuote, "userquotenumber", sNumber);
+            SetField(oQuote, "lastserverupdate", dtChanged.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture));
+            if (iStatus != null)
+                SetField(oQuote, "status", iStatus.ToString());
+            oQuote.Save(QuoteFile(gQuote));
+            return oQuote;
+        }
+
+        private static void SetField(XElement oQuote, string sField, string sValue)
+        {
+            if (oQuote.Element(sField) == null)
+                oQuote.Add(new XElement(sField));
+            oQuote.Element(sField).SetAttributeValue("Value", sValue);
+        }
+
+        /// <summary>The answer the client reads: its type, the text it shows, and the quote's number and time to update its copy with.</summary>
+        private static XElement Reply(string sType, XElement oQuote, string sText, XElement oMore)
+        {
+            string sNumber = Value(oQuote, "userquotenumber");
+            return new XElement("ZALDETIAMessage", new XAttribute("type", sType), new XAttribute("NewDateFormat", "True"),
+                new XElement("messagedata", new XElement("usermessage", sText), new XElement("quoteid", Value(oQuote, "id")),
+                    new XElement("updatedatabase", new XElement("quote", new XElement("quoteid", Value(oQuote, "id")),
+                        new XElement("quotenumber", sNumber), new XElement("QuoteNumber", sNumber),
+                        new XElement("LastServerUpdate", Value(oQuote, "lastserverupdate")), oMore))),
+                new XElement("backgroundprocessing", "false"), new XElement("displaymessagetouser", "true"));
+        }
+
+        /// <summary>
+        /// An order, certify or booking request: the quote is stored as sent and answered as pending; the server accepts it a
+        /// second later, when the quote moves to the status, which comes to the user as a message.
+        /// </summary>
+        private static object[] Request(Dictionary<string, string> a, string sKeys, string sQuote, string sAnswer, string sPending, string sDone, int iStatus, string sText)
+        {
+            Guid gQuote = new Guid(a[sQuote]);
+            DateTime dtNow = DateTime.Now;
+            XElement oPending = Reply(sPending, StoreQuote(a[sKeys], gQuote, null, dtNow), sText, null);
+            XElement oDone = XElement.Parse(File.ReadAllText(QuoteFile(gQuote)));
+            SetField(oDone, "lastserverupdate", dtNow.AddSeconds(1).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture));
+            SetField(oDone, "status", iStatus.ToString());
+            oDone.Save(QuoteFile(gQuote));
+            PostMessage(a, sDone, Reply(sDone, oDone, sText, new XElement("status", iStatus)));
+            return new object[] { "Success", sAnswer, Compressed(oPending.ToString()) };
+        }
+
+        /// <summary>A message for the user, as the client reads its messages, kept in messages/USERID/.</summary>
+        private static void PostMessage(Dictionary<string, string> a, string sName, XElement oText)
+        {
+            // The request names its user and machine with either case of the first letter.
+            Guid gUser = new Guid(a.First(p => p.Key.ToLower() == "userid").Value), gMachine = new Guid(a.First(p => p.Key.ToLower() == "machineid").Value);
+            Guid gMessage = Guid.NewGuid();
+            string sFolder = Path.Combine(s_sFolder, "messages", gUser.ToString());
+            Directory.CreateDirectory(sFolder);
+            new XElement("message", new XElement("machineid", gMachine), new XElement("userid", gUser), new XElement("messagetext", oText.ToString()),
+                new XElement("messagedate", DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture)), new XElement("messagename", sName),
+                new XElement("messageid", gMessage), new XElement("BackGroundProcessing", 1), new XElement("DisplayMessageToUser", 1),
+                new XElement("ProcessingFinished", 0), new XElement("MessageRead", 0)).Save(Path.Combine(sFolder, gMessage + ".xml"));
+        }
+    }
+}

@@ -1,0 +1,74 @@
+Imports DorroTo.RenderControl.Primes
+Imports WeltaRia
+Imports Xunit
+
+''' <summary>PK220 (142 -> 265 -> 261, WindowDrawing), loaded through TelvoTia as the configurator loads it, drawing
+''' windows the test builds.</summary>
+Partial Public Class PKChainTests
+    <Fact>
+    Public Sub PK220_GetParametricName_NamesTheShapeThatDrawsTheWindow()
+        Dim drawing As Object = LoadPK(220, "WindowDrawing")
+        Assert.Equal("WeltaRia.PKLibrary.WindowDrawing", drawing.GetType().FullName)
+
+        ' the shape's own template (the chain's base), the product's (WindowDrawing), a series', and a shape above all
+        Assert.Equal("Octagon", ParametricName(drawing, NewWindow(ProductTypes.Casement), WindowTypes.rtOctagon))
+        Assert.Equal("QuadSlider", ParametricName(drawing, NewWindow(ProductTypes.QuadSlider), WindowTypes.rtOctagon))
+        Dim thermo = NewWindow(ProductTypes.Casement)
+        thermo.SeriesID = 20
+        Assert.Equal("Thermo", ParametricName(drawing, thermo, WindowTypes.rtOctagon))
+        Assert.Equal("TruncatedHip", ParametricName(drawing, NewWindow(ProductTypes.QuadSlider), WindowTypes.TruncatedHip))
+    End Sub
+
+    <Fact>
+    Public Sub PK220_CommonDrawMe_PutsTheSlabImagesBehindTheGlassImages()
+        Dim drawing As Object = LoadPK(220, "WindowDrawing")
+        Dim unit = NewWindow(ProductTypes.Casement)
+        Dim slab As New LayerContainer("Slab Images"), glass As New LayerContainer("Glass Images"), frame As New LayerContainer("Frame")
+        unit.oPC.AddLayer(slab) : unit.oPC.AddLayer(glass) : unit.oPC.AddLayer(frame)
+        Dim frameOrder = frame.DrawOrder
+        Dim common As New VSACommon()
+        common.Windows.Add(unit)
+
+        ' 082's Common.DrawMe hands the common to CommonDrawMe
+        drawing.CommonDrawMe(common)
+        Assert.True(slab.DrawOrder < glass.DrawOrder)
+        Assert.Equal(frameOrder, frame.DrawOrder)
+    End Sub
+
+    <Fact>
+    Public Sub PK220_FilterAvailableDrawings_ShowsOnePictureForTheUnitsThatShareIt()
+        Dim drawing As Object = LoadPK(220, "WindowDrawing")
+        Dim upper = NewWindow(ProductTypes.Casement), lower = NewWindow(ProductTypes.Casement), other = NewWindow(ProductTypes.Casement)
+        upper.VisualIndicator = "B" : upper.StartY = 40
+        lower.VisualIndicator = "A"
+        other.VisualIndicator = "C"
+        Dim drawings As New DrawingSectionList()
+        drawings.Add(Picture("Hardware", "lever.png", lower))
+        drawings.Add(Picture("Hardware", "lever.png", upper))
+        drawings.Add(Picture("Hardware", "knob.png", other))
+
+        drawing.FilterAvailableDrawings(drawings)
+        ' the two levers are one drawing of both units, named bottom up; the knob stays its own
+        Assert.Equal(2, drawings.Count)
+        Assert.Equal("A, B", drawings.Single(Function(d) d.ImageName = "lever.png").WindowDisplayString)
+        Assert.Equal("C", drawings.Single(Function(d) d.ImageName = "knob.png").WindowDisplayString)
+    End Sub
+
+    ' GetParametricName fills the drawing information (PK1's structure) it is handed by reference; held as a ValueType,
+    ' which VB does not copy when it is passed on as an Object.
+    Private Shared Function ParametricName(drawing As Object, unit As Window, shape As WindowTypes) As String
+        Dim method = drawing.GetType().GetMethod("GetParametricName")
+        Dim info = DirectCast(Activator.CreateInstance(method.GetParameters()(1).ParameterType.GetElementType()), ValueType)
+        info.GetType().GetField("Shape").SetValue(info, shape)
+        info.GetType().GetField("ProductType").SetValue(info, unit.ProductType)
+        Dim args() As Object = {unit, info}
+        method.Invoke(drawing, args)
+        Return CStr(args(1).GetType().GetField("ParametricName").GetValue(args(1)))
+    End Function
+
+    Private Shared Function Picture(name As String, imageName As String, unit As Window) As DrawingSection
+        Dim section As New DrawingSection(7, name) With {.Image = New System.Drawing.Bitmap(1, 1), .ImageName = imageName}
+        section.Windows.Add(unit)
+        Return section
+    End Function
+End Class
