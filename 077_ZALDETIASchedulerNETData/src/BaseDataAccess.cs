@@ -29,6 +29,19 @@ namespace ZALDETIA.SchedulerNET
             return user != null && user.ValidateSecurity(securityName);
         }
 
+        /// <summary>
+        /// A text box's key filter (104's load quantity): true rejects the key. Backspace and the digits pass; a '.'
+        /// passes once, unless IgnoreFormat (whole numbers only).
+        /// </summary>
+        public static bool IsNumber(char pChr, string pTxt, bool IgnoreFormat)
+        {
+            if (pChr == 8 || (pChr >= '0' && pChr <= '9'))
+            {
+                return false;
+            }
+            return IgnoreFormat || pChr != '.' || pTxt.IndexOf('.') != -1;
+        }
+
         /// <summary>An open connection to the FENMERO database of the configuration; the caller closes it.</summary>
         public SqlConnection GetFENMEROConn()
         {

@@ -46,5 +46,8 @@ namespace ZALDETIA.SchedulerNET
         public bool UseMultipleCurrencies { get; set; }
         public bool ShowItemGroupIntegrationFields { get; set; }
         public bool EnableAdvancedLotControl { get; set; }
+        // Read by 135 (the completion date change).
+        /// <summary>Whether a completion date change checks that no assembly then starts on or after the plan ship date.</summary>
+        public bool EnableChangeStartWarning { get; set; }
     }
 }

@@ -190,12 +190,12 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 		}
 
 		/// <summary>
-		/// Always raises RunMachinesEvent with true.
+		/// Always raises RunMachinesEvent from WIP.
 		/// </summary>
 		private void tsbtnMachines_Click(object sender, EventArgs e)
 		{
 			if (RunMachinesEvent != null)
-				RunMachinesEvent(true);
+				RunMachinesEvent(ScheduleControlSource.FromWIP);
 		}
 
 		#endregion

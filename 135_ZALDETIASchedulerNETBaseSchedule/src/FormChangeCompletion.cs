@@ -178,10 +178,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             get
             {
                 // Any state other than All or None, including nothing checked, reads as
-                // RecalculatePending.
-                if (radioAll.Checked) { return StartDateRecalculation.RecalculateAll; }
-                if (radioNone.Checked) { return StartDateRecalculation.DoNotRecalculate; }
-                return StartDateRecalculation.RecalculatePending;
+                // Pending.
+                if (radioAll.Checked) { return StartDateRecalculation.All; }
+                if (radioNone.Checked) { return StartDateRecalculation.None; }
+                return StartDateRecalculation.Pending;
             }
         }
 

@@ -9,7 +9,8 @@ namespace TenTec.Windows.iGridLib
     public enum iGSortOrder { None, Ascending, Descending }
     public enum iGSortType { Default, ByValue, ByText, ByImageIndex, Custom, CustomCompareMethod, String, ByAuxValue, DateTimeOutlookStyle, CaseSensitive, UserDefined = Custom }
     public enum iGRowType { Normal, AutoGroupRow, AutoGroup = AutoGroupRow }
-    public enum iGCellType { Text, Check, CheckBox = Check, Bool }
+    /// <summary>NotSet: the style leaves the type to the row's or column's style.</summary>
+    public enum iGCellType { NotSet, Text, Check, CheckBox = Check, Bool }
     public enum iGBool { NotSet, True, False }
     [Flags] public enum iGCellFlags { None = 0, DisplayText = 1, DisplayImage = 2 }
     public enum iGStringTrimming { None, Character, Word, EllipsisCharacter, EllipsisWord, EllipsisPath }
@@ -192,6 +193,7 @@ namespace TenTec.Windows.iGridLib
     public interface IiGDropDownControl
     {
         object GetItemByValue(object value, bool firstByOrder);
+        object GetItemValue(object item);
         object GetItemByText(string text);
         int GetItemImageIndex(object item);
         Control GetDropDownControl(iGrid grid, Font font, Type interfaceType);
@@ -213,7 +215,12 @@ namespace TenTec.Windows.iGridLib
     public class iGBeforeCommitEditEventArgs : iGCellEventArgs
     {
         public iGBeforeCommitEditEventArgs(int r, int c, object newValue) : base(r, c) { NewValue = newValue; }
+        /// <summary>An edit with its text, value, image and drop-down item (the last argument: none of the callers gives one).</summary>
+        public iGBeforeCommitEditEventArgs(int r, int c, string newText, object newValue, int newImageIndex, object newDropDownControlItem, object newAuxValue) : base(r, c)
+        { NewText = newText; NewValue = newValue; NewImageIndex = newImageIndex; NewDropDownControlItem = newDropDownControlItem; }
         public object NewValue { get; set; }
+        public int NewImageIndex { get; set; } = -1;
+        public object NewDropDownControlItem { get; set; }
         public string NewText { get; set; }
         public iGEditResult Result { get; set; }
     }
@@ -266,6 +273,7 @@ namespace TenTec.Windows.iGridLib
         object IiGDropDownControl.GetItemByValue(object value, bool firstByOrder) { return Items.Find(i => Equals(i.Value, value)); }
         object IiGDropDownControl.GetItemByText(string text) { return Items.Find(i => i.Text == text); }
         int IiGDropDownControl.GetItemImageIndex(object item) { return -1; }
+        object IiGDropDownControl.GetItemValue(object item) { return item == null ? null : ((iGDropDownListItem)item).Value; }
         Control IiGDropDownControl.GetDropDownControl(iGrid grid, Font font, Type interfaceType) { return null; }
         void IiGDropDownControl.OnShow() { }
         void IiGDropDownControl.OnShowing() { }
@@ -300,7 +308,7 @@ namespace TenTec.Windows.iGridLib
         public int RowIndex { get; }
     }
     /// <summary>The grid actions PerformAction runs.</summary>
-    public enum iGActions { ClearRowsSelection, ClearCellsSelection, SelectNone, MarkNone }
+    public enum iGActions { ClearRowsSelection, ClearCellsSelection, SelectNone, MarkNone, ClearAllRowsSelection, ClearAllCellsSelection }
     public delegate void iGRequestEditEventHandler(object sender, iGRequestEditEventArgs e);
     public delegate void iGTextBoxTextChangedEventHandler(object sender, iGTextBoxTextChangedEventArgs e);
     public delegate void iGTextBoxFilterCharEventHandler(object sender, iGTextBoxFilterCharEventArgs e);

@@ -280,7 +280,7 @@ namespace TenTec.Windows.iGridLib
         public void AutoWidth(int firstRowIndex, int rowCount, bool includeHeader) { }
         /// <summary>The column's cells, by row index.</summary>
         public iGColCellCollection Cells { get { return new iGColCellCollection(this); } }
-        internal iGrid Grid { get; set; }
+        public iGrid Grid { get; internal set; }
         /// <summary>Sorts the grid's rows by this column's cell values.</summary>
         public void DoDefaultSort(Keys modifierKeys, iGSortOrder order)
         {
@@ -616,6 +616,7 @@ namespace TenTec.Windows.iGridLib
         /// <summary>A second value the cell keeps beside the shown one (sorting by it: iGSortType.ByAuxValue).</summary>
         public object AuxValue { get; set; }
         public iGCol Col { get { return m_oCol; } }
+        public iGrid Grid { get { return Row != null ? Row.Grid : m_oCol == null ? null : m_oCol.Grid; } }
         /// <summary>The cell's rectangle in the grid.</summary>
         public Rectangle Bounds
         {

@@ -1,6 +1,7 @@
 using System;
 using ZALDETIA.LocalDataAccess;
 using System.Data;
+using System.Data.SqlClient;
 using WeltaRia;
 using System.Collections;
 using System.Collections.Generic;
@@ -77,6 +78,27 @@ namespace ZALDETIA.CommonLibrary.ProductGroups
             oXML.Append("</ProductGroup>");
             oXML.Append("\n");
             return oXML.ToString();
+        }
+
+        /// <summary>
+        /// The configurators' preferences, global changes and series global changes keep the product
+        /// groups they use as SerializeProductGroup writes them. Each copy of OldXML there is replaced
+        /// by NewXML, or removed when the group is Deleted, and the column's last-updated time is
+        /// set, so the clients take the new XML at their next synchronisation.
+        /// </summary>
+        public void UpdatePrefGlobalChangesXML(clsProductGroup ProductGroup, SqlConnection CenterPointConnection, SqlConnection ParadigmPlusConnection, string OldXML, string NewXML, bool Deleted)
+        {
+            string[,] sColumns = { { "Preferences", "PrefLastUpdated" }, { "GlobalChanges", "GCLastUpdated" }, { "GlobalChangesSeries", "GCSLastUpdated" } };
+            for (int i = 0; i < sColumns.GetLength(0); i++)
+            {
+                string sColumn = "CAST(" + sColumns[i, 0] + " AS nvarchar(max))";
+                using (SqlCommand oCmd = new SqlCommand("UPDATE Configurators SET " + sColumns[i, 0] + " = REPLACE(" + sColumn + ", @OldXML, @NewXML), " + sColumns[i, 1] + " = GETDATE() WHERE CHARINDEX(@OldXML, " + sColumn + ") > 0", CenterPointConnection))
+                {
+                    oCmd.Parameters.AddWithValue("@OldXML", OldXML);
+                    oCmd.Parameters.AddWithValue("@NewXML", Deleted ? String.Empty : NewXML);
+                    oCmd.ExecuteNonQuery();
+                }
+            }
         }
 
         public void WriteProductGroupXML(XmlWriter oWriter, List<clsProductGroup> oList)

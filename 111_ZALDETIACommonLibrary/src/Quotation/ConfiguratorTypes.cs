@@ -218,6 +218,8 @@ namespace ZALDETIA.CommonLibrary
         AV = 623,
         DACS = 624,
         DECGraphic = 625,
-        eCenterpoint = 626
+        eCenterpoint = 626,
+        // Named by 104 (the load quantity dialog): lines of a configurator outside the suite, loaded by whole orders as Standard ones.
+        OutsideConfigurator = 627
     }
 }

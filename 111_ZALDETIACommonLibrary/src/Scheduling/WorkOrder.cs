@@ -61,6 +61,11 @@ namespace ZALDETIA.CommonLibrary.Scheduling
         public bool Checked { get; set; }
         public bool RemoveFromShipment { get; set; }
         public bool SplitFlag { get; set; }
+        // Named by 104 (the load quantity dialog): the order's own quantity, and whether it is loaded on a trailer.
+        public double WorkOrderQty { get; set; }
+        public bool IsLoaded { get; set; }
+        // Named by 135 (the completion date change): when the order was completed; MinValue while it is not.
+        public DateTime CompletedDate { get; set; }
         [Serialization(false)]
         public BOMItemList BOM { get; set; }
         [Serialization(false)]
