@@ -10,6 +10,10 @@ namespace WeltaRia.BusinessLogic
         /// </summary>
         None = 0,
         WindowCallSize = 1,
-        WindowsetCallSize = 2
+        WindowsetCallSize = 2,
+        // Named by the configurator's screens (132).
+        CallSize = 3,
+        QuestionWindow = 4,
+        QuestionWindowset = 5
     }
 }

@@ -20,6 +20,30 @@ namespace WeltaRia.BusinessLogic
         NoSelection = 10,
         PartsEnteredOrderAdded = 11,
         PartsEnteredOrderNotPriced = 12,
-        UnitSelection = 13
+        UnitSelection = 13,
+        // Named by the configurator's drawing (132).
+        ConfigClearedForNewBlock = 14,
+        NotYetStarted = 15,
+        // Named by the configurator's screens (132).
+        AssessmentReview = 16,
+        BillOfMaterials = 17,
+        ConfigurationMode = 18,
+        ConfiguratorType = 19,
+        EditingProductSelection = 20,
+        HasAbortedACustomSDL = 21,
+        IncompatibilityReview = 22,
+        LayoutQuestionsNotCompleted = 23,
+        MultipleMullsCreated = 24,
+        NoMullsCreated = 25,
+        Nomenclature = 26,
+        Normal = 27,
+        PartSelection = 28,
+        PartsConfigurator = 29,
+        ProductSearchResultsMode = 30,
+        ProductSelectionInProgress = 31,
+        ProductSelectionOver = 32,
+        SingleMullCreated = 33,
+        UnitConfigurator = 34,
+        WindowLevelAssessment = 35
     }
 }

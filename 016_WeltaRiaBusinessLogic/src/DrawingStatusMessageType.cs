@@ -27,6 +27,8 @@ namespace WeltaRia.BusinessLogic
         DimensionsComplete,
         Questions,
         QuestionsAdditional,
-        SpecialOrderCannotBeDisplayed
+        SpecialOrderCannotBeDisplayed,
+        // Named by the configurator's drawing (132).
+        NotRenderable_HeadMullion
     }
 }

@@ -7,11 +7,17 @@ namespace WeltaRia.BusinessLogic
     {
         Standard,
         Custom,
-        // Members the business logic names (appended).
-        enProduct = 2,
+        // The business logic's name for a standard unit (its add applies the chosen standard).
+        enProduct = Standard,
         // 059's warm start adds a window set as a custom unit.
         CU = Custom,
         // Named by the configurator's screens (132).
-        UnitTypeMonoCAD = 3
+        UnitTypeMonoCAD = 3,
+        // 165's product selection form: a windowset added without its layout questions' dialog.
+        NotAUnit = 4,
+        // Named by the configurator's screens (132).
+        FloorStand = 5,
+        System = 6,
+        This = 7
     }
 }

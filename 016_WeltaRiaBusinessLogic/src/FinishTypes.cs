@@ -15,6 +15,15 @@ namespace WeltaRia.BusinessLogic
         FinishAndExit,//finish and exit the configurator
         FinishAndNew, //finish and continue with a new configuration
         FinishAndCopy,//finish and copy to create a new configuration based off the prexisting unit
-        FinishAndNext //Will Select the next non handled unit and enter the configurator for it
+        FinishAndNext, //Will Select the next non handled unit and enter the configurator for it
+        // Named by the configurator's screens (132).
+        AcceptAndCopy = FinishAndCopy,
+        AcceptAndNew = FinishAndNew,
+        AcceptAndNext = FinishAndNext,
+        Back = 4,
+        CopyConfiguration = 5,
+        FinishAndProcess = 6,
+        New = 7,
+        Next = 8
     }
 }

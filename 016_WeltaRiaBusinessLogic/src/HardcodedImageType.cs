@@ -25,6 +25,8 @@ namespace WeltaRia.BusinessLogic
         KeepSize,
         // Members the configurator's screens name (appended).
         ComingSoon = 15,
-        errReadingFile = 16
+        errReadingFile = 16,
+        // Named by the configurator's screens (132).
+        StopImage = 17
     }
 }

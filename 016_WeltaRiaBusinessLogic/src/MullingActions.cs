@@ -13,6 +13,16 @@ namespace WeltaRia.BusinessLogic
         /// <summary>
         /// A change to the mulling grid both adds and removes units.
         /// </summary>
-        ChangeMullingGrid   //Add and Remove go together
+        ChangeMullingGrid,   //Add and Remove go together
+        // Named by the configurator's screens (132).
+        FinishConfiguration = 6,
+        TryCopyWindowAndSingleMull = 7,
+        TrySideBySideStacking = 8,
+        TryStandardMulling = 9,
+        // 165's mulling options form's names: a new unit, removing a unit, a copy of the group's units or of one unit.
+        Mulling = AddUnit,
+        UnitRemoval = RemoveUnit,
+        MullingCombinedWithCopy = AddCopyOfUnit,
+        MullingCombinedWithCopyPartialSelection = AddCopyOfPartialUnit
     }
 }

@@ -10,6 +10,13 @@ namespace WeltaRia.BusinessLogic
         /// </summary>
         OK,
         InvalidQuickCode,
-        NormalQuickCode
+        NormalQuickCode,
+        // 165's product selection form's names: an invalid code, and a normal code that asks its layout questions.
+        INVALID_CODE = InvalidQuickCode,
+        REQUIRES_QUESTIONS = NormalQuickCode,
+        // Named by the configurator's screens (132).
+        InvalidCode = 3,
+        LayoutQuestion = 4,
+        Success = 5
     }
 }

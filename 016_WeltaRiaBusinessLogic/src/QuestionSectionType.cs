@@ -48,6 +48,15 @@ namespace WeltaRia.BusinessLogic
         /// <summary>
         /// Category - a top-level section that groups others (059's StepsContainAllVisibleUnlockedQuestions reports under its name).
         /// </summary>
-        Category = 10
+        Category = 10,
+        // Named by the configurator's screens (132).
+        Additional = 11,
+        AttributeGroup = 12,
+        Frame = 13,
+        Manufacturing = 14,
+        NewThing = 15,
+        Other = 16,
+        Product = 17,
+        Style = 18
     };
 }

@@ -30,7 +30,7 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
         /// </summary>
         private void InitializeComponent()
         {
-            this.oDrawingRules = new WeltaRiaEditor.DrawingDiscovery.UI.DrawingRulesControl();
+            this.oDrawingRules = new WeltaRiaEditor.DrawingDiscovery.UI.DrawingParametricsBrowserControl();
             this.panel1 = new System.Windows.Forms.Panel();
             this.btnClose = new System.Windows.Forms.Button();
             this.panel1.SuspendLayout();
@@ -84,7 +84,7 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
 
         #endregion
 
-        private DrawingRulesControl oDrawingRules;
+        private DrawingParametricsBrowserControl oDrawingRules;
         private System.Windows.Forms.Panel panel1;
         private System.Windows.Forms.Button btnClose;
     }

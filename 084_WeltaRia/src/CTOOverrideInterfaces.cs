@@ -442,7 +442,15 @@ namespace WeltaRia
             CopyUnit = 3,
             MultipleMulls = 4,
             Normal = 5,
-            UseExistingSettings = 6
+            UseExistingSettings = 6,
+            // Named by the configurator's screens (132).
+            AddUnit = 7,
+            Automatic = 8,
+            ClearExistingMullRules = 9,
+            CopyMullDefaultOnly = 10,
+            Default = 11,
+            // Named by the configurator's screens (132).
+            Unknown = 12
         }
 
         #endregion //Nested Types

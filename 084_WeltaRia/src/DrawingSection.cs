@@ -37,6 +37,11 @@ namespace WeltaRia
         public bool IsProductPhoto { get; set; }
         /// <summary>The detail drawing the section shows, for detail drawings.</summary>
         public int DetailsDrawingsID { get; set; }
+        /// <summary>What kind of section it is: a photo, the line's primary drawing, or another drawing.</summary>
+        public DrawingSectionType Type
+        {
+            get { return IsProductPhoto ? DrawingSectionType.Photo : (PrimaryOnLineItem ? DrawingSectionType.Primary : DrawingSectionType.Drawing); }
+        }
         /// <summary>The units the drawing shows, as written on the line item's drawing.</summary>
         public string WindowDisplayString { get; set; }
         /// <summary>The section's own 3D model, when it shows one; the drawing logic draws the window's assigned image only

@@ -160,6 +160,11 @@ namespace WeltaRia
         // Settings the configurator screens (165 WeltaRia.UI) read.
         public bool AutoAdvanceToAnyProperty { get; set; }
         public bool CompressTreeOnCustomItems { get; set; }
+        public bool DisplayImagesForProductTreeNodes { get; set; }
+        public bool SelectNumberWideFromProductTreeImages { get; set; }
+        public bool HideCustomItemButton { get; set; }
+        public string CustomItemButtonName { get; set; } = "Custom";
+        public bool AlwaysUseUXConfigurator { get; set; }
         public string CopyAndMullGroupedUnitsRadioText { get; set; }
         public string CopyAndMullGroupedUnitsRadioToolTip { get; set; }
         public string CopyAndMullSingleUnitRadioText { get; set; }
@@ -307,5 +312,45 @@ namespace WeltaRia
         public string DefaultIconTooltip { get; set; } = string.Empty;
         public string DefaultInfolinkIconURL { get; set; } = string.Empty;
         public string InfoLinkDefaultToolTipMessageQuestion { get; set; } = string.Empty;
+        // The configurator's main screen's settings (132): switches, texts, its tabs, and the post-process plug-in it runs on
+        // finishing (the assembly file, its folder, and the class, derived from AConfiguratorPostProcess; none by default).
+        public bool AllowCustomSpecialOrderDrawings { get; set; }
+        public bool CanFinishAndNewWhenEditingLine { get; set; }
+        public bool ClearAnswersToBrand { get; set; }
+        public bool DisallowAcceptingConfigurationIfPricingIsInvalid { get; set; }
+        public bool DisplayCurrentPKVersionInConfigurator { get; set; }
+        public bool EnableGrilleCopyMirror { get; set; }
+        public bool EnableSizeLimitationsPrediction { get; set; }
+        public bool HideImportExportButton { get; set; }
+        public bool HideSpecialOrderOnLimitationsForm { get; set; }
+        public bool ImportUnit { get; set; }
+        public bool PromptUserAboutUnsavedChangesWhenCancellingConfiguration { get; set; }
+        public bool SetSpecialOrderCommentsOnLineItemChildLines { get; set; }
+        public bool ShowMoreButton { get; set; }
+        public bool UsePerformanceTabInGraphicDEC { get; set; }
+        public bool UsePreferencesTab { get; set; }
+        public bool UseSimplifiedDefaultFocus { get; set; }
+        public bool ViewBOM { get; set; }
+        public bool ViewSizingCalculations { get; set; }
+        /// <summary>The most product search results shown; 0 for no limit.</summary>
+        public int LimitNumberProductSearchResults { get; set; }
+        public int MaxNomenclatureSearchResults { get; set; } = int.MaxValue;
+        /// <summary>The product tree's answer image size in pixels (135 is the default the screens check for).</summary>
+        public int ProductTreeImageSize { get; set; } = 135;
+        public GraphicDecDefaultTabOptions DefaultTab { get; set; }
+        public InfolinkIconDrawLocation DefaultInfolinkIconDrawLocation { get; set; }
+        public ProductSearchImageDisplayTypes ProductSearchImageDisplayType { get; set; }
+        public string ClearAnswersButtonText { get; set; } = string.Empty;
+        public string ClearAnswersButtonToolTip { get; set; } = string.Empty;
+        public string ConfiguratorViewWarningMessage { get; set; } = string.Empty;
+        public string CustomerPricingTabName { get; set; } = string.Empty;
+        public string InfoLinkDefaultToolTipMessageQuestionGroup { get; set; } = string.Empty;
+        public string InvalidCustomerPriceMessageForAnswers { get; set; } = string.Empty;
+        public string LoadingCustomerPriceMessageForAnswers { get; set; } = string.Empty;
+        public string PartsAnswerImageDisplayName { get; set; } = string.Empty;
+        public string ProductSearchPriceName { get; set; } = string.Empty;
+        public string PostProcessAssembly { get; set; }
+        public string PostProcessAssemblyLocation { get; set; }
+        public string PostProcessClass { get; set; }
     }
 }

@@ -86,7 +86,11 @@ namespace WeltaRia
 
         ProductSearch = 1 << 4,
         // Members the business logic names (appended).
-        SearchResultOutput = 32
+        SearchResultOutput = 32,
+        // Named by the configurator's screens (132).
+        AssessmentAndSelectAttribute = 64,
+        AvailableAttribute = 128,
+        DimensionQuestion = 256
     }
 
     /// <summary>

@@ -145,6 +145,9 @@ namespace WeltaRia
         // Members the business logic names (appended).
         CBWA = 4,
         ChangingUnit = 5,
-        ProductNomenclatureChange = 6
+        ProductNomenclatureChange = 6,
+        // Named by the configurator's screens (132).
+        DEC = 7,
+        Nomenclature = 8
     }
 }

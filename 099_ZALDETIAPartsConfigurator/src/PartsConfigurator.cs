@@ -10,6 +10,7 @@ using System.Windows.Forms;
 using System.Xml;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.PartsConfigurator.Data;
+using WeltaRia.DecGraphic.PartsConfigurator;
 using WeltaRia.Log;
 using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;

@@ -22,7 +22,9 @@ Partial Public Class NonCS_BillOfMaterials
     ''' Returns the value of the named instruction on an assembly, or a message explaining why none
     ''' was found.
     ''' </summary>
-    Protected Overridable Function GetOtherAssemblyInstructionValue(ByVal oBomLookupRoutinesAttributes As BOMLookupRoutineAttributes, ByVal sAssemblyName As String, ByVal sInstructionName As String) As String
+    Protected Overridable Function GetOtherAssemblyInstructionValue(ByRef oBomLookupRoutinesAttributes As BOMLookupRoutineAttributes, ByVal sAssemblyName As String, ByVal sInstructionName As String) As String
+        oBomLookupRoutinesAttributes.OtherAssemblyName = sAssemblyName
+        oBomLookupRoutinesAttributes.OtherInstructionName = sInstructionName
         Dim oCurrentBOMInstruction As BOMInstruction
         Dim oAssembly As BOMAssembly
         Dim sReturnString As String

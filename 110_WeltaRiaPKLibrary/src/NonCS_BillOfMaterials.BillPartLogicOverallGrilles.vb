@@ -287,6 +287,9 @@ Partial Public Class NonCS_BillOfMaterials
         Public ReferenceMull As WeltaRia.Mull
         Public ParentAssemblyID As Integer
         Public ParentAssemblyPartID As Integer
+        ' the assembly and instruction GetOtherAssemblyInstructionValue last read, for the history log
+        Public OtherAssemblyName As String
+        Public OtherInstructionName As String
 
         Public Sub New(ByVal NewReferenceWindow As WeltaRia.AWindow)
             Me.New()

@@ -1340,6 +1340,7 @@ Partial Public Class NonCS_BillOfMaterials
         [WindowFilterRuleExcludedGeneratedBom]
         [Write]
         [wrote_to]
+        [Equals]
     End Enum
 
     ''' <summary>

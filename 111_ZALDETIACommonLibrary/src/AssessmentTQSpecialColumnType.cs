@@ -10,6 +10,8 @@ namespace ZALDETIA.CommonLibrary
         Normal = 2,
         REGULAR = 3,
         // Named by the configurator's screens (132).
-        DimensionColumn = 4
+        DimensionColumn = 4,
+        // Named by the configurator's screens (132).
+        Accessories = 5
     }
 }

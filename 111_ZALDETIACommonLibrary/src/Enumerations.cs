@@ -123,7 +123,9 @@ namespace ZALDETIA.CommonLibrary
         // Use power of 2 values for each database name 
         SqlServerAndSharedPKFile = 32,
         // 059's ConfiguratorFilePaths names the PK database's flag.
-        PKDatabase = PK
+        PKDatabase = PK,
+        // Named by the parts configurator (099): the application folder itself is shared (no app-server specific one).
+        App = 64
     }
 
     /// <summary>
@@ -280,6 +282,9 @@ namespace ZALDETIA.CommonLibrary
         NA = 134,
         Recommended = 135,
         Resolving = 136,
+        // Named by the configurator's screens (132).
+        CannotCertify = DontAllowCertify,
+        CannotOrder = DontAllowOrder
     }
 
     public enum TransactionStatuses
@@ -494,6 +499,20 @@ namespace ZALDETIA.CommonLibrary
         Quoting = 512,
         // Named by the configurator's screens (132).
         AssessmentModeFinish = 1024, RollOver = 2048,
+        // Named by the configurator's screens (132).
+        AddMullPanel = 4096,
+        ChangeMull = 8192,
+        ClearAnswers = 16384,
+        Configurator = 32768,
+        ConfiguratorBalancerClicked = 65536,
+        FlexMull = 131072,
+        FromMullViewToMainProduct = 262144,
+        MainProduct = 524288,
+        MullUnit = 1048576,
+        Nomenclature = 2097152,
+        ProductChanged = 4194304,
+        ProductSelection = 8388608,
+        SuggestedChanges = 16777216
     }
 
     public enum WPFTextAlignment

@@ -10,6 +10,11 @@ namespace ZALDETIA.CommonLibrary
         ProductCategory = RetailProductCategory,
         Tree = 4,
         // Members the business logic names (appended).
-        ProductTree = 5
+        ProductTree = 5,
+        // Named by the configurator's image overlay searchers (132).
+        WinSet = WindowSet,
+        Prod = ProductTree,
+        Brand = 6,
+        ProdGpsSearch = 7
     }
 }

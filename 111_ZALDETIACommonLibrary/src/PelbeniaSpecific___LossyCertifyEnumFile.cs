@@ -354,7 +354,9 @@ namespace ZALDETIA.CommonLibrary
 	public enum LineItemControlDictionaryTypes
 	{
 		Hardware,
-		Software
+		Software,
+		// Named by the configurator's screens (132).
+		SoftwareMode = 2
 	}
 
 	public enum LineItemControlViews
@@ -694,7 +696,11 @@ namespace ZALDETIA.CommonLibrary
 		Thirtysecond = ThirtyTwo,
 		Sixtyfourth = SixtyFour,
 		// Named by the older DEC controls (243).
-		_64 = SixtyFour
+		_64 = SixtyFour,
+		// Named by the configurator's screens (132).
+		In16ths = Sixteen,
+		Sixty4ths = SixtyFour,
+		ThirtySecondsOver = 4
 	}
 
 	public enum MessageEncodingType
@@ -1260,7 +1266,9 @@ namespace ZALDETIA.CommonLibrary
 		/// </summary>
 		FatalError,
 		// Named by 269 (PK testing: the PK conversion message levels it counts and reports).
-		MinorNote, FullLog, Medium
+		MinorNote, FullLog, Medium,
+		// Named by the parts configurator (099): the line's part is gone and the update can't go on.
+		Failure = FatalError
 	}
 
 	public enum PKDLLTypes
@@ -1821,7 +1829,9 @@ namespace ZALDETIA.CommonLibrary
 		// Named by 009 (WeltaRia.ClientApplication).
 		Canvas = 12, Jpeg = 13, SignedDocument = 14,
 		// Named by 009 (Form1).
-		TouchQuoteSignedDocument = 15
+		TouchQuoteSignedDocument = 15,
+		// Named by 165 (the mulling options form): a line's photo (the touch quote's camera takes Jpeg) and its thumbnail.
+		LIJPEG = Jpeg, LIThumbnail = 16
 	}
 
 	public enum QuoteConstructionSubType
@@ -2098,7 +2108,10 @@ namespace ZALDETIA.CommonLibrary
 	{
 		None,
 		Partial,
-		Hardware
+		Hardware,
+		// Named by the configurator's screens (132).
+		Tier0 = 3,
+		Tier2 = 4
 	}
 
 	public enum ReportExportTypesEnum

@@ -81,6 +81,18 @@ namespace ZALDETIA.CommonLibrary
         ListColumn = 131,
         RightReference = 132,
         Row = 133,
-        Text = 134
+        Text = 134,
+        // Named by the configurator's screens (132).
+        IndentColumnDefinition = 135,
+        Shape = 136,
+        All = 137,
+        // Named by the configurator's screens (132).
+        ColumnDefinitionGeneric = 138,
+        Element = 140,
+        GridSplitter = 141,
+        GridSplitterGeneric = 142,
+        ProductConfiguratorLabel = 143,
+        TogglePlay = 144,
+        WPF = 145
     }
 }

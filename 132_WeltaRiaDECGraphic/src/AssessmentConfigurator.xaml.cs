@@ -304,8 +304,8 @@ namespace WeltaRia.DECGraphic
                 this.m_oProductConfiguratorConfiguration.Quote,
                 this.m_oEditedLI,
                 true,
-                ref this.m_oNoteRuntimeInformation,
-                ref bAnyNoteHasImage);
+                out this.m_oNoteRuntimeInformation,
+                out bAnyNoteHasImage);
             // The notes button is shown only when some note carries an image.
             this.btnNotes.Visibility = bAnyNoteHasImage ? Visibility.Visible : Visibility.Collapsed;
             if (bAnyNoteHasImage) RefreshNotesImage();
@@ -942,7 +942,7 @@ namespace WeltaRia.DECGraphic
                     CurrentConfiguratorState currentState = this.DetermineState(oWrappingQuestion, this.AssessmentWindowSet);
                     List<QuickCode> productSelectionQuickCodes = new List<QuickCode>();
 
-                    newAnswers = ItemBusinessLogic.GetAnswersForProductSelectionQuestion(oWrappingQuestion, ref selectedAnswerTag, this.FullProductTree, productSelectionQuickCodes, m_oProductConfiguratorConfiguration.AllDataAccess, SectionToDisplay);
+                    newAnswers = ItemBusinessLogic.GetAnswersForProductSelectionQuestion(oWrappingQuestion, out selectedAnswerTag, this.FullProductTree, productSelectionQuickCodes, m_oProductConfiguratorConfiguration.AllDataAccess, SectionToDisplay);
                 }
                 else
                 {
@@ -2049,7 +2049,7 @@ namespace WeltaRia.DECGraphic
                 {
                     AWindowGroup tmpAWindowGroup = this.AssessmentWindowGroup;
                     bool ScreensAdded = false;
-                    AddFormBusinessLogic.RunLogicForWindowSetAdd(ref ScreensAdded, ref tmpAWindowGroup, AssessmentWindowSet, EUnitType.UnitTypeMonoCAD, null, Guid.Empty, null);
+                    AddFormBusinessLogic.RunLogicForWindowSetAdd(out ScreensAdded, ref tmpAWindowGroup, AssessmentWindowSet, EUnitType.UnitTypeMonoCAD, null, Guid.Empty, null);
                     AddFormBusinessLogic.PerformMullValidation(this.AssessmentWindowGroup, this.AssessmentWindowSet);
 
                     SetInDECMode(true);
@@ -2141,7 +2141,7 @@ namespace WeltaRia.DECGraphic
                 {
                     BusinessLogicDEC.BetweenInitialProductSelectionAndDEC(this.AssessmentWindowGroup,
                         null, /* Linked AWindowGroup */
-                        ref oRejectedLimitations,
+                        out oRejectedLimitations,
                         m_oProductConfiguratorConfiguration.SpecialOrderUnitByDefault,
                         ref iMullNumber,
                         ref iMullColumnNumber,

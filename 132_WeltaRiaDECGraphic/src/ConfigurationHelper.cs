@@ -1363,7 +1363,7 @@ namespace WeltaRia.DECGraphic
                     foreach (NormalTreeNode treeNode in question.PartsTreeNodeAnswers)
                     {
                         int brandID = treeNode.BrandID;
-                        TreeNodeInTree partTreeImage = new TreeNodeInTree();
+                        WeltaRia.BusinessLogic.TreeNodeInTree partTreeImage = new WeltaRia.BusinessLogic.TreeNodeInTree();
                         partTreeImage.DisplayName = treeNode.DisplayName;
 
                         //find the brand of the part tree node so the image path matches that brand
@@ -1510,7 +1510,7 @@ namespace WeltaRia.DECGraphic
         {
             List<QuickCode> validQuickCodes = new List<QuickCode>();
             AnswerTag ansTagSelected = null;
-            AnswerTagList tree_content = ItemBusinessLogic.GetAnswersForProductSelectionQuestion(question, ref ansTagSelected, productTreeInfo, validQuickCodes, configInfo.AllDataAccess, productSelectionSection);
+            AnswerTagList tree_content = ItemBusinessLogic.GetAnswersForProductSelectionQuestion(question, out ansTagSelected, productTreeInfo, validQuickCodes, configInfo.AllDataAccess, productSelectionSection);
 
             // Loop through and create menu.
             foreach (AnswerTag tags in tree_content)
@@ -1883,7 +1883,7 @@ namespace WeltaRia.DECGraphic
         /// <summary>
         /// Launches the infolink viewer dialog.
         /// </summary>
-        public static void OnClickAnswerInfoLink(AnswerTag answer, QuestionInformation question, CombinedProductSelectionAndDECConfiguration configInfo, Window parentWindow)
+        public static void OnClickAnswerInfoLink(AnswerTag answer, QuestionInformation question, CombinedProductSelectionAndDECConfiguration configInfo, System.Windows.Window parentWindow)
         {
             if (answer.InfoLinkDefinedRespectingOverrides())
             {
@@ -1898,7 +1898,7 @@ namespace WeltaRia.DECGraphic
             }
         }
 
-        public static void OnClickQuestionInfoLink(InfoLinkInfo link, CombinedProductSelectionAndDECConfiguration configInfo, Window parentWindow)
+        public static void OnClickQuestionInfoLink(InfoLinkInfo link, CombinedProductSelectionAndDECConfiguration configInfo, System.Windows.Window parentWindow)
         {
             if (link != null)
             {

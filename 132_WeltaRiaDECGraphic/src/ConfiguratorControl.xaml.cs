@@ -70,8 +70,8 @@ namespace WeltaRia.DECGraphic {
             // A feature-search start is marked completed before conversion, because the method
             // value is passed into the convertor and later into the metrics.
             if (ParentForm.FeatureSearch &&
-                CompletedInitialConfigurationMethod == InitialConfigurationMethods.FeatureSearch) {
-                CompletedInitialConfigurationMethod = InitialConfigurationMethods.FeatureSearchCompleted;
+                CompletedInitialConfigurationMethod == ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods.FeatureSearch) {
+                CompletedInitialConfigurationMethod = ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods.FeatureSearchCompleted;
             }
 
             // A cancelled mull assessment drops the stacked-unit assessment from the line template
@@ -194,7 +194,7 @@ namespace WeltaRia.DECGraphic {
             ConfigurationSessionHelper.PerformUnitFinishFilteringUpdates(
                 Configuration,
                 completedLIM,
-                ref fullTreeReset);
+                out fullTreeReset);
             if (fullTreeReset) {
                 FullProductTree = null;
             }
@@ -265,7 +265,7 @@ namespace WeltaRia.DECGraphic {
                   .InsertPerformanceRecordOperationTotals(
                     ZALDETIA.CommonLibrary.PerformanceData.OperationType.GuidedProductSelectionUsed,
                     true,
-                    ZALDETIA.CommonLibrary.ConfiguratorTypes.Undefined,
+                    ZALDETIA.CommonLibrary.ConfiguratorTypes.undefined,
                     1,
                     true);
                 ParentForm.UsedGuidedProductSelection = false;
@@ -419,7 +419,7 @@ namespace WeltaRia.DECGraphic {
 
             PerformUnitFinish(finishType);
             Configuration.InitialProductListSelections = null;
-            CompletedInitialConfigurationMethod = InitialConfigurationMethods.Undefined;
+            CompletedInitialConfigurationMethod = ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods.Undefined;
             IsAcceptAndCopyLine = false;
             ProductSelectionIsForChangeWorkflow = false;
             ChangeWorkflowProductTree = null;
@@ -517,8 +517,8 @@ namespace WeltaRia.DECGraphic {
             var tbTopInfoText = ConfigurationSessionHelper.SetNextLIM(
                 acceptAndCopyFinishResults.NextLIM,
                 true,
-                ref cloneWasBooked,
-                ref specialOrderStatus,
+                out cloneWasBooked,
+                out specialOrderStatus,
                 SubconfiguratorContextInformation != null,
                 m_strTopInfo);
             if (!string.IsNullOrWhiteSpace(tbTopInfoText)) {
@@ -572,7 +572,7 @@ namespace WeltaRia.DECGraphic {
                 ConfigurationSessionHelper.ConvertExistingLIMToWG(Configuration,
                     acceptAndCopyFinishResults.NextLIM,
                     true, // Don't clone - it was created as a clone of the line item master being duplicated
-                    ref productTreeErrorMessage);
+                    out productTreeErrorMessage);
             if (!string.IsNullOrWhiteSpace(productTreeErrorMessage)) {
                 MessageBox.Show(productTreeErrorMessage);
             }

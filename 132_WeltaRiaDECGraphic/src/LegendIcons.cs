@@ -20,6 +20,7 @@ namespace WeltaRia.DECGraphic
         RemovesPromotion = 0x200,
         MatchesAssessment = 0x400,
         QuestionHasDefaultedAnswer = 0x0800,
+        NoIcon = None,
     }
 
     public static class LegendIconsStatic

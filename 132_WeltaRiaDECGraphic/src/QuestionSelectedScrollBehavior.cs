@@ -27,6 +27,9 @@ namespace WeltaRia.DECGraphic
         /// If the question is in the top half of the window at the time of the request, it will be moved
         /// as close to the middle of the window as possible.
         /// </summary>
-        ScrollToMiddleIfInTopHalf
+        ScrollToMiddleIfInTopHalf,
+        // Named by the configurator's screens (132).
+        DoNotMove = 4,
+        TryAutoFocus = 5
     }
 }

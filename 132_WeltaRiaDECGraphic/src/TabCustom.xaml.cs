@@ -55,7 +55,7 @@ namespace WeltaRia.DECGraphic
 			//Here will set up the custom UI region.	
             if (this.m_oCustomRegion == null && this.m_oProgrammingPoints != null)
 	    { 
-                CustomUIFramework.ABootstrapper customFramework = this.m_oProgrammingPoints.GetCustomUIFrameworkInstance();
+                ZALDETIA.CustomUIFramework.ABootstrapper customFramework = this.m_oProgrammingPoints.GetCustomUIFrameworkInstance();
                 if (customFramework != null)
                 { 
                     //set up IConfigurator data transfer object

@@ -173,7 +173,7 @@ namespace WeltaRia.DECGraphic
 
                         // The called method can set Cancelled itself. Then no result is posted and
                         // the loop stops.
-                        WeltaRia.BusinessLogic.CustomerPricingBusinessLogic.GetAdditionalPriceForAnswer(behindTheScenesWorker, toPredict, clonedWindowGroup, true, ParamStruct.DataAccess, ConvertorForAnswerCalc, ParamStruct.CurrentAnswerPricing, m_oAnswerPredictionQuote, ParamStruct.QuestionSection, ParamStruct.Question, ParamStruct.TipToTipDimensions, NumericDisplayParameters, null, null, clonedWindowGroup.ParadigmPlusAppConfig, Configuration.CenterpointApplicationObject, Configuration.ProgrammingPoints, Configuration.ConfiguratorAppObject, Configuration.User, ref Cancelled, ref newAnswerPrice);
+                        WeltaRia.BusinessLogic.CustomerPricingBusinessLogic.GetAdditionalPriceForAnswer(behindTheScenesWorker, toPredict, clonedWindowGroup, true, ParamStruct.DataAccess, ConvertorForAnswerCalc, ParamStruct.CurrentAnswerPricing, m_oAnswerPredictionQuote, ParamStruct.QuestionSection, ParamStruct.Question, ParamStruct.TipToTipDimensions, NumericDisplayParameters, null, null, clonedWindowGroup.ParadigmPlusAppConfig, Configuration.CenterpointApplicationObject, Configuration.ProgrammingPoints, Configuration.ConfiguratorAppObject, Configuration.User, ref Cancelled, out newAnswerPrice);
 
                         if (Cancelled)
                         {
@@ -232,7 +232,7 @@ namespace WeltaRia.DECGraphic
             // For mull width and height questions the range is the intersection of all non-custom
             // source mulls. For example, mulls allowing 10–50 and 20–40 give a range of 20–40.
             // Custom mulls never narrow it.
-            if (param.OverarchingPredictionParams.Question.QuestionClass == QuestionClasses.MullWidth || param.OverarchingPredictionParams.Question.QuestionClass == QuestionClasses.MullHeight)
+            if (param.OverarchingPredictionParams.Question.QuestionClass == QuestionClass.MullWidth || param.OverarchingPredictionParams.Question.QuestionClass == QuestionClass.MullHeight)
             {
                 if (param.OverarchingPredictionParams.Question.SourceMulls != null)
                 {
@@ -387,7 +387,7 @@ namespace WeltaRia.DECGraphic
                     editFactoryLimitation.DisplayInLimitationPreview = true;
                     // Mull width is tagged as a mull limitation. Mull height, like every other
                     // question class, falls under Coded.
-                    editFactoryLimitation.LimitationType = param.OverarchingPredictionParams.Question.QuestionClass == QuestionClasses.MullWidth ? LimitationTypes.Mull : LimitationTypes.Coded;
+                    editFactoryLimitation.LimitationType = param.OverarchingPredictionParams.Question.QuestionClass == QuestionClass.MullWidth ? LimitationTypes.Mull : LimitationTypes.Coded;
                     editFactoryLimitation.LimitationLevel = LimitationLevels.Coded;
                     string minMaxFormatIdentifier;
                     // The message template follows the backend measurement system, matching the
@@ -583,7 +583,7 @@ namespace WeltaRia.DECGraphic
             // starts empty.
             if (Configuration.WindowGroup.aMullWindowGroups.Count == 1)
             {
-                QuestionControlWPF condoQuestion = EnumerateQuestionsPrevious(null).FirstOrDefault(x => x.QuestionInfo.QuestionClass == QuestionClasses.CommentRoom);
+                QuestionControlWPF condoQuestion = EnumerateQuestionsPrevious(null).FirstOrDefault(x => x.QuestionInfo.QuestionClass == QuestionClass.CommentRoom);
                 if (condoQuestion != null)
                 {
                     currentCondos = condoQuestion.QuestionInfo.AnswerText;
@@ -692,7 +692,7 @@ namespace WeltaRia.DECGraphic
 
                     if (selectedWindow == null)
                     {
-                        if (WindowGroup.FindMullByID(LatestSelection, ref WindowSet) != null)
+                        if (WindowGroup.FindMullByID(LatestSelection, out WindowSet) != null)
                         {
                             selectedObjects = new List<Guid>();
                             //If the selected item is not a unit it must be a mull

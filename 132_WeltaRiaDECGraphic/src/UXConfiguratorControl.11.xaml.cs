@@ -43,7 +43,7 @@ namespace WeltaRia.DECGraphic
         /// The wait cursor and the mull button states are always restored in the finally block,
         /// including after the early return on error.
         /// </summary>
-        private void UpdateTheWorld(Boolean ResetGrilleTruncation, Boolean AutoAdvance, SubconfiguratorContextInformation AfterDisplayUnitConfiguratorContext, Boolean FirstTimeForConfiguration, bool clearAnswerPricingCache, string TargetDimension, LimitationList nomenclatureMessages)
+        private void UpdateTheWorld(Boolean ResetGrilleTruncation, Boolean AutoAdvance = false, SubconfiguratorContextInformation AfterDisplayUnitConfiguratorContext = null, Boolean FirstTimeForConfiguration = false, bool clearAnswerPricingCache = true, string TargetDimension = null, LimitationList nomenclatureMessages = null)
         {
             Mouse.OverrideCursor = Cursors.Wait;
             try
@@ -507,9 +507,9 @@ namespace WeltaRia.DECGraphic
         /// Keeps the nomenclature section only through the two-argument overload, where that choice
         /// is explicit; this overload removes it.
         /// </summary>
-        private void RemoveAllSections(Boolean KeepProductSelectionSection)
+        private void RemoveAllSections(Boolean bKeepProductSelectionSection = false)
         {
-            RemoveAllSections(KeepProductSelectionSection, false);
+            RemoveAllSections(bKeepProductSelectionSection, false);
         }
 
         private void RemoveAllSections(Boolean KeepProductSelectionSection, Boolean keepNomenclatureSelectionSection)

@@ -25,6 +25,8 @@ using System.ComponentModel.Design;
 
 namespace WeltaRia.DECGraphic
 {
+    using Point = System.Windows.Point;
+
 	/// <summary>WPF User Control that serves as the primary DEC screen.</summary>
 	public partial class UXConfiguratorControl : UserControl, IUnitIsCompleteDisplayHost
 	{
@@ -111,7 +113,7 @@ namespace WeltaRia.DECGraphic
 				using (new ParadigmPerformanceDisposable(Configuration.ParadigmPerformanceList, "AcceptTextEntry:" + SelectedQuestion.QuestionInfo.QuestionText, "How long it took to apply an answer for a question"))
 				{
 					DateTime perfStartTime = DateTime.Now;
-					PerformanceData.TimedInfoOperation performanceData = PerformanceData.TimedInfoOperation.Undefined;
+					ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation performanceData = ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.Undefined;
 					if (Configuration.ConfiguratorAppConfig.CanViewQAScriptHistory)
 					{
 						// History logs are cleared on both the main and the nomenclature window
@@ -248,7 +250,7 @@ namespace WeltaRia.DECGraphic
 						using (new ParadigmPerformanceDisposable(Configuration.ParadigmPerformanceList, "AcceptTextEntry:" + SelectedQuestion.QuestionInfo.QuestionText, "How long it took to apply an answer for a question"))
 						{
 							DateTime perfStartTime = DateTime.Now;
-							PerformanceData.TimedInfoOperation performanceData = PerformanceData.TimedInfoOperation.Undefined;
+							ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation performanceData = ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.Undefined;
 							if (Configuration.ConfiguratorAppConfig.CanViewQAScriptHistory)
 							{
 								ConfigurationSessionHelper.ClearAllQAHistoryLogs(this.WindowGroup);
@@ -312,7 +314,7 @@ namespace WeltaRia.DECGraphic
 		/// A single | rather than || makes both the quantity and the answer get saved;
 		/// short-circuiting would drop the answer whenever the quantity changed.
 		/// </summary>
-		private bool HandleSaveTextEntryWhenTryPerformAction(QuestionControlWPF TargetQuestion)
+		private bool HandleSaveTextEntryWhenTryPerformAction(QuestionControlWPF TargetQuestion = null)
 		{
 			return (HandleSaveTextEntryQuantity(TargetQuestion, true, CurrentConfiguratorState == CurrentConfiguratorState.WindowLevelAssessment)
 				| HandleSaveTextEntryAnswer(TargetQuestion));
@@ -434,7 +436,7 @@ namespace WeltaRia.DECGraphic
 		/// <summary>Applies the current control's value to the configuration.</summary>
 		/// <param name="resetGrilleTruncation">Becomes true if the grille truncation preference was reset.</param>
 		/// <param name="targetDimension">The target dimension name to go to.</param>
-		private bool AttemptSaveTextEntry(out bool resetGrilleTruncation, out string targetDimension, ref PerformanceData.TimedInfoOperation performanceData)
+		private bool AttemptSaveTextEntry(out bool resetGrilleTruncation, out string targetDimension, ref ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation performanceData)
 		{
 			targetDimension = null;
 			bool pass = false;
@@ -593,11 +595,11 @@ namespace WeltaRia.DECGraphic
 					if (ConfigurationStartTime != DateTime.MinValue)
 					{
 						// General configuration usage
-						AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(ConfigurationStartTime, endTime, PerformanceData.TimedInfoOperation.SpecLSoftDECConfiguratorUsage, true, ConfiguratorTypes.DECConfigurator, Windowset.GetIdentifierForWindowSetList(this.WindowGroup.WindowSets), Configuration.ConfiguratorAppObject.ConfiguratorSessionID, true, WindowGroup.DataAccess.CurrentBrandID);
+						AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(ConfigurationStartTime, endTime, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.SpecLSoftDECConfiguratorUsage, true, ConfiguratorTypes.DECConfigurator, Windowset.GetIdentifierForWindowSetList(this.WindowGroup.WindowSets), Configuration.ConfiguratorAppObject.ConfiguratorSessionID, true, WindowGroup.DataAccess.CurrentBrandID);
 						// DEC configuration usage (not any pre-elev or part usage)
 						if (Context == ConfigurationSessionContexts.DECConfiguration)
 						{
-							AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(ConfigurationStartTime, endTime, PerformanceData.TimedInfoOperation.DECConfiguratorUsageTime, true, ConfiguratorTypes.DECConfigurator, Windowset.GetIdentifierForWindowSetList(this.WindowGroup.WindowSets), Configuration.ConfiguratorAppObject.ConfiguratorSessionID, true, WindowGroup.DataAccess.CurrentBrandID);
+							AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(ConfigurationStartTime, endTime, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.DECConfiguratorUsageTime, true, ConfiguratorTypes.DECConfigurator, Windowset.GetIdentifierForWindowSetList(this.WindowGroup.WindowSets), Configuration.ConfiguratorAppObject.ConfiguratorSessionID, true, WindowGroup.DataAccess.CurrentBrandID);
 						}
 					}
 				}
@@ -616,7 +618,7 @@ namespace WeltaRia.DECGraphic
 			ctrlDrawingContainer.CustomMenuItemClicked -= new EventHandler<CustomMenuItemClickedEventArgs>(DrawingControl_CustomMenuItemClicked);
 			ctrlDrawingContainer.BeforeDXFGeneration -= new RenderControl.DXFGenerationHandler(Configuration.DrawingRenderControl_BeforeDXFGeneration);
 			ctrlDrawingContainer.AfterDXFGeneration -= new RenderControl.DXFGenerationHandler(Configuration.DrawingRenderControl_AfterDXFGeneration);
-            ctrlDrawingContainer.DrawingEnabledUpdated -= new PropControl.DrawingContainer.DrawingEnabledChangedHandler(ctrlDrawingContainer_DrawingEnabledChanged);
+            ctrlDrawingContainer.DrawingEnabledUpdated -= new DrawingContainer.DrawingEnabledChangedHandler(ctrlDrawingContainer_DrawingEnabledChanged);
             
             if (IsSubconfigurator)
 			{
@@ -812,7 +814,7 @@ namespace WeltaRia.DECGraphic
 			if (Configuration.User == null || !Configuration.User.ValidateSecurity("AllowHardLimitations"))
 			{
 				bool hardStopFound = false;
-				if (!bCustom && BusinessLogicDEC.CheckForHardStop(this.WindowGroup, false, ref hardStopFound))
+				if (!bCustom && BusinessLogicDEC.CheckForHardStop(this.WindowGroup, false, out hardStopFound))
 				{
 					// The sunroom configurator may go past a hard stop once the user confirms;
 					// elsewhere a hard stop always blocks.

@@ -243,7 +243,7 @@ namespace WeltaRia.DECGraphic
             // This is always passed as false, and the dialog's value for it is never read back.
             bool bShowUnapprovedBFProducts = false;
             using (WeltaRia.DEC.FormConfiguratorOptions forConfigOptions = new WeltaRia.DEC.FormConfiguratorOptions(
-                WeltaRia.Data.ApplicationPrefs.DECAcceptActions.AutoNone,
+                ApplicationPrefs.DECAcceptActions.AutoNone,
                 false, //  UserCanChangeAcceptWithErrorsOption,
                 ctrlDrawingContainer.ShowSimpleUnitDimensions, //  bShowSimpleUnitDimensions,
                 this.Configuration.ConfiguratorAppConfig.AlwaysMaximizeConfigurator,

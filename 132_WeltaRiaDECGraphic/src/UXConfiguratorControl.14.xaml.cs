@@ -30,7 +30,7 @@ namespace WeltaRia.DECGraphic
 
             if (mullAndCopy)
             {
-                BusinessLogicDEC.GetUnitToCopyFromCurrentSelection(_selectedWindowset, SelectedWindowIDs, WindowGroup, ref windowSetToCopy, ref windowToCopy);
+                BusinessLogicDEC.GetUnitToCopyFromCurrentSelection(_selectedWindowset, SelectedWindowIDs, WindowGroup, out windowSetToCopy, out windowToCopy);
             }
 
             var allowedActions = BusinessLogicDEC.DetermineAllowedMullingActions(WindowGroup, WasBooked, Configuration.AddingStandard,
@@ -88,7 +88,7 @@ namespace WeltaRia.DECGraphic
                                                                 Configuration.Quote, Configuration.CenterpointApplicationObject, true, allowedActions, CurrentStyles))
                         {
                             dlg.CanMullUnitCheckEvent += CanMullThisUnit;
-                            dlg.Owner = Window.GetWindow(this);
+                            dlg.Owner = System.Windows.Window.GetWindow(this);
                             bool? resultDialog = dlg.ShowDialog();
                             selectedMullingSites = dlg.SelectedSites;
 
@@ -116,7 +116,7 @@ namespace WeltaRia.DECGraphic
                                         {
                                             SyncWindowSetObjects.SyncWindowSetData(WindowGroup, dlg.SelectedWindowSet, ref wsToUse, false, WindowGroup.ParadigmPlusAppConfig.CustomDimensionNameWidth,
                                                                                         WindowGroup.ParadigmPlusAppConfig.CustomDimensionNameWidth, true, true, SynchronizationContext.DEC, true);
-                                            WeltaRia.BusinessLogic.MullCopyWindowsetParameters mullCopyWindowsetParameters = new WeltaRia.BusinessLogic.MullCopyWindowsetParameters(WindowGroup, dlg.SelectedSites, dlg.SelectedWindowSet, wsToUse);
+                                            MullCopyWindowsetParameters mullCopyWindowsetParameters = new MullCopyWindowsetParameters(WindowGroup, dlg.SelectedSites, dlg.SelectedWindowSet, wsToUse);
                                             WindowGroup.LibraryObject.MullCopyWindowsetSetup(mullCopyWindowsetParameters);
                                             WindowGroup.StackingInProgress = false;
                                             SetInDECMode(false, null);
@@ -327,7 +327,7 @@ namespace WeltaRia.DECGraphic
             return convertor.ConvertLIMToWG(NextLIM, parameters);
         }
 
-        private bool CanMullThisUnit(bool longCheck, bool mullAndCopy, WeltaRia.BusinessLogic.AWindowset windowSetToCopy, WeltaRia.BusinessLogic.AWindow windowToCopy, MullingSiteList selectedMullingSites)
+        private bool CanMullThisUnit(bool longCheck, bool mullAndCopy, AWindowset windowSetToCopy, AWindow windowToCopy, MullingSiteList selectedMullingSites)
         {
             return WeltaRia.BusinessLogic.BusinessLogicDEC.CanMullThisUnit(longCheck, mullAndCopy, windowSetToCopy, windowToCopy, selectedMullingSites, WindowGroup, Configuration.TokenID);
         }
@@ -342,7 +342,7 @@ namespace WeltaRia.DECGraphic
             if (_selectedWindowset != null)
             {
                 string message = null;
-                if (BusinessLogicDEC.CanDeleteWindowset(WindowGroup, _selectedWindowset, ref message))
+                if (BusinessLogicDEC.CanDeleteWindowset(WindowGroup, _selectedWindowset, out message))
                 {
                     Cursor cursor = System.Windows.Input.Mouse.OverrideCursor;
 
@@ -542,7 +542,7 @@ namespace WeltaRia.DECGraphic
                 //Make sure we revert to the old one.
                 AWindowset oldWindowSet = null;
                 AWindowset originalWindowSet = null;
-                AddFormBusinessLogic.PerformChangeUnitStart(this.WindowGroup, _selectedWindowsetIndex, ProductSelectionWindowset, ref oldWindowSet, ref originalWindowSet);
+                AddFormBusinessLogic.PerformChangeUnitStart(this.WindowGroup, _selectedWindowsetIndex, ProductSelectionWindowset, out oldWindowSet, out originalWindowSet);
                 Mull mullForSelection = null;
                 // Index 0 has no unit below it to stack on, so only the non-stacking change path
                 // applies. Any higher index stacks on the window set directly below it.
@@ -551,10 +551,10 @@ namespace WeltaRia.DECGraphic
                     AWindowset firstWindowSet = WindowGroup.WindowSets[_selectedWindowsetIndex - 1];
 
                     BeforeStackingRulesDisplayedParameters beforeStackingRulesDisplayedParameters = null;
-                    AddFormBusinessLogic.PerformChangeUnitStackingStart(this.WindowGroup, _selectedWindowsetIndex, ProductSelectionWindowset, firstWindowSet, oldWindowSet, ref mullForSelection,
-                                                                            ref beforeStackingRulesDisplayedParameters);
+                    AddFormBusinessLogic.PerformChangeUnitStackingStart(this.WindowGroup, _selectedWindowsetIndex, ProductSelectionWindowset, firstWindowSet, oldWindowSet, out mullForSelection,
+                                                                            out beforeStackingRulesDisplayedParameters);
                     #region DIALOG - Stacking Rules
-                    StackingRules sr = new StackingRules(ProductSelectionWindowset, mullForSelection, this.Configuration.ConfiguratorAppConfig, new WeltaRia.BusinessLogic.NumericDisplayParameters(Configuration.DisplayMeasurementType, this.NumericDisplayParameters.BackendMeasurementType, Common.CommonFunctions.GetTolerance(ZALDETIA.CommonLibrary.MeasurementTypesFractionTolerance.In16ths))
+                    StackingRules sr = new StackingRules(ProductSelectionWindowset, mullForSelection, this.Configuration.ConfiguratorAppConfig, new WeltaRia.BusinessLogic.NumericDisplayParameters(Configuration.DisplayMeasurementType, this.NumericDisplayParameters.BackendMeasurementType, CommonFunctions.GetTolerance(ZALDETIA.CommonLibrary.MeasurementTypesFractionTolerance.In16ths))
                                                             , beforeStackingRulesDisplayedParameters);
                     // When the rules dialog is not shown, its DialogResult is left at its default.
                     // That default is not Cancel, so the stacking still goes ahead using the

@@ -57,7 +57,7 @@ namespace WeltaRia.DECGraphic
 
         if (WindowGroup.MullingWorkflow == MullingWorkflows.MullTemporaryMain)
         {
-          if (ConfigurationHelper.PerformSideBySideStackingLogic(ProductSelectionWindowset, true, m_iSelectedWindowsetIndex,
+          if (ConfigurationHelper.PerformSideBySideStackingLogic(ProductSelectionWindowset, true, _selectedWindowsetIndex,
            CurrentProductTree.SelectedMullingSites, false,
             null, BeforeStackingRulesDisplayedParameters.StackingRulesMode.Automatic, AddFormBusinessLogic,
           WindowGroup, Configuration, NumericDisplayParameters))
@@ -78,11 +78,11 @@ namespace WeltaRia.DECGraphic
         if (performedSideBySideLogic)
         {
           bool syncByWidth = Configuration.ConfiguratorAppConfig.AllowSyncingByCallSize && SyncWindowSetObjects.CanSyncByCallWidth(this.WindowGroup, Configuration.ConfiguratorAppConfig.CustomDimensionNameWidth);
-          bool syncByHeight = Configuration.ConfiguratorAppConfig.AllowSyncingByCallSize && SyncWindowSetObjects.CanSyncByCallHeight(m_oSelectedWindowset, Configuration.ConfiguratorAppConfig.CustomDimensionNameHeight);
+          bool syncByHeight = Configuration.ConfiguratorAppConfig.AllowSyncingByCallSize && SyncWindowSetObjects.CanSyncByCallHeight(_selectedWindowset, Configuration.ConfiguratorAppConfig.CustomDimensionNameHeight);
 
           // 2016-08-22:  Pass the main selected windowset on the remote DECGraphic control so that the synchronized dimensions are updated between it and the changed windowset.
           AWindowset aRemoteSelectedWindowset = this.ProductSelectionWindowset;
-          SyncWindowSetObjects.SyncWindowSetData(this.WindowGroup, m_oSelectedWindowset, ref aRemoteSelectedWindowset, false,
+          SyncWindowSetObjects.SyncWindowSetData(this.WindowGroup, _selectedWindowset, ref aRemoteSelectedWindowset, false,
             Configuration.ConfiguratorAppConfig.CustomDimensionNameWidth, Configuration.ConfiguratorAppConfig.CustomDimensionNameHeight, syncByWidth, syncByHeight,
               SynchronizationContext.Nomenclature);
 
@@ -102,7 +102,7 @@ namespace WeltaRia.DECGraphic
 
         bool wasCancelled = false;
         AWindowGroup windowGroup = this.WindowGroup;
-        AddFormBusinessLogic.RunLogicForWindowSetAdd(ref wasCancelled, ref windowGroup, ProductSelectionWindowset, EUnitType.This, null, Guid.Empty, m_oOriginalEditWindowGroup);
+        AddFormBusinessLogic.RunLogicForWindowSetAdd(out wasCancelled, ref windowGroup, ProductSelectionWindowset, EUnitType.This, null, Guid.Empty, m_oOriginalEditWindowGroup);
 
         // A cancelled add may return a different group through the ref argument, and that group
         // becomes the current one.
@@ -134,7 +134,7 @@ namespace WeltaRia.DECGraphic
         // reset and the cached groups dropped.
         if (ChangeWorkflowIsForClearAnswers == true)
         {
-          m_oNomenclatureWindowGroup = null;
+          _nomenclatureWindowGroup = null;
           AssessmentWindowGroup = null;
           ChangeWorkflowIsForClearAnswers = false;
         }
@@ -174,16 +174,16 @@ namespace WeltaRia.DECGraphic
         else
         {
           #region completed initial configuration method
-          if (this.TentativeInitialConfigurationMethod != InitialConfigurationMethods.Unknown)
+          if (this.TentativeInitialConfigurationMethod != ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods.Unknown)
           {
-            if (this.TentativeInitialConfigurationMethod == InitialConfigurationMethods.GuidedProductSelection)
+            if (this.TentativeInitialConfigurationMethod == ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods.GuidedProductSelection)
             {
               m_iSelectedGuidedProductSelectionNodeID = GetCurrentGuidedProductSelectionLeafNodeID();
               // A non-zero leaf node means guided selection reached a product, and the method is
               // then recorded as UserMadeUnknown.
               if (m_iSelectedGuidedProductSelectionNodeID != 0)
               {
-                this.TentativeInitialConfigurationMethod = InitialConfigurationMethods.UserMadeUnknown;
+                this.TentativeInitialConfigurationMethod = ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods.UserMadeUnknown;
               }
             }
             this.CompletedInitialConfigurationMethod = this.TentativeInitialConfigurationMethod;

@@ -26,26 +26,6 @@ namespace WeltaRia.DECGraphic
     /// </summary>
     public partial class UXConfiguratorControl : UserControl, IUnitIsCompleteDisplayHost
     {
-        #region Private Properties
-        //Object used to pass data between the main and worker thread when generating size recommendations.
-        private class SizeRecommendationParams
-        {
-            public WindowGroupCloneSnapshot WindowGroupSnapShot;
-            public WeltaRia.Data.IAppDataAccess DataAccess;
-            public StandardSizeRecommendationCollection SizeRecommendations;
-            public ObservableCollectionAsync<IStandardSizeRecommendation> PrevRecs;
-        }
-
-        //Object used to pass data between the main and worker thread when validating size recommendations.
-        private class SizeRecommendationValidationParams
-        {
-            public WindowGroupCloneSnapshot WindowGroupSnapShot;
-            public WeltaRia.Data.IAppDataAccess DataAccess;
-            public IStandardSizeRecommendationCollection SizeRecommendationsToValidate;
-            public IStandardSizeRecommendationCollection ValidatedRecommendations;
-        }
-        #endregion
-
         #region Event Handlers
         #region Application Level Event Handlers
         /// <summary>

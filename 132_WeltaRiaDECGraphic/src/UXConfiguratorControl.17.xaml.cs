@@ -711,7 +711,7 @@ namespace WeltaRia.DECGraphic
             // The wait cursor is always put back in the finally block, even when selection fails.
             Cursor prevCursor = Mouse.OverrideCursor;
             Mouse.OverrideCursor = Cursors.Wait;
-            TentativeInitialConfigurationMethod = InitialConfigurationMethods.ProductMatch;
+            TentativeInitialConfigurationMethod = ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods.ProductMatch;
             try
             {
                 source.Selected = true;
@@ -736,7 +736,7 @@ namespace WeltaRia.DECGraphic
 
                 AWindowGroup cloneWG = WindowGroup;
                 bool cloned = false;
-                AddFormBusinessLogic.VerifyWindowGroup(newBrandID, ref cloneWG, ref cloned, m_oOriginalEditWindowGroup);
+                AddFormBusinessLogic.VerifyWindowGroup(newBrandID, ref cloneWG, out cloned, m_oOriginalEditWindowGroup);
                 SetWindowGroup(cloneWG, false);
 
                 SetCurrentConfigurationBrandID(WindowGroup.DataAccess.CurrentBrandID);
@@ -770,7 +770,7 @@ namespace WeltaRia.DECGraphic
                 }
                 else
                 {
-                    performMUL = BusinessLogicLayoutQuestions.LayoutQuestionsNeedInput(ProductSelectionWindowset, ref layoutQuestionToSelect, requiredAnswersForMatch);
+                    performMUL = BusinessLogicLayoutQuestions.LayoutQuestionsNeedInput(ProductSelectionWindowset, out layoutQuestionToSelect, requiredAnswersForMatch);
                 }
 
                 if (performMUL)
@@ -781,7 +781,7 @@ namespace WeltaRia.DECGraphic
                 {
                     // With no layout input needed, the product is added straight away and the view
                     // goes to design mode.
-                    AddFormBusinessLogic.RunLogicForWindowSetAdd(ref cloned, ref cloneWG, ProductSelectionWindowset, EUnitType.FloorStand, null, Guid.Empty, null);
+                    AddFormBusinessLogic.RunLogicForWindowSetAdd(out cloned, ref cloneWG, ProductSelectionWindowset, EUnitType.FloorStand, null, Guid.Empty, null);
                     AddFormBusinessLogic.PerformMullValidation(WindowGroup, ProductSelectionWindowset);
                     SetInDECMode();
                 }

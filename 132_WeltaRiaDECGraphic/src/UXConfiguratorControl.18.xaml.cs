@@ -23,6 +23,8 @@ using System.ComponentModel;
 
 namespace WeltaRia.DECGraphic
 {
+    using Point = System.Windows.Point;
+
     /// <summary>
     /// Interaction logic for UXConfiguratorControl.xaml
     /// </summary>
@@ -195,7 +197,7 @@ namespace WeltaRia.DECGraphic
         /// <summary>
         /// Method is responsible for initializing the screen when we are in nomenclature mode.  Calls the UpdateTheWorld method once it has done the initialization.
         /// </summary>
-        private void SetInNomenclatureMode(bool firstTimeForConfiguration, bool skipUpdateTheWorld)
+        private void SetInNomenclatureMode(bool firstTimeForConfiguration, bool skipUpdateTheWorld = false)
         {
             CurrentConfiguratorState = CurrentConfiguratorState.Nomenclature;
 
@@ -260,7 +262,7 @@ namespace WeltaRia.DECGraphic
             if (curPTI == null)
             {
                 ConfigurationSessionHelper.MakeFullProductTree(Configuration, this.ItemBusinessLogic,
-                    this.Context, m_iSelectedGuidedProductSelectionNodeID, IsSubconfigurator, out m_oFullPTI, ref m_iPreviousQuoteAssociatedProductGroupCount);
+                    this.Context, m_iSelectedGuidedProductSelectionNodeID, IsSubconfigurator, out FullProductTree, ref m_iPreviousQuoteAssociatedProductGroupCount);
                 curPTI = FullProductTree;
             }
             QuestionSectionInformation nomenclatureQSI =

@@ -11,6 +11,8 @@ using TenTec.Windows.iGridLib;
 
 namespace WeltaRia.DECGraphic
 {
+    using Point = System.Windows.Point;
+
     public partial class UXConfiguratorControl : UserControl, IUnitIsCompleteDisplayHost
     {
         private List<BaseAnswerControlWPF> BuildCallSizeGrid(QuestionControlWPF callSizeQuestion, AnswerGrid callSizeAnswers)
@@ -127,8 +129,8 @@ namespace WeltaRia.DECGraphic
                             // cell, so running this grid again on the same cells would convert
                             // them twice. The round trip through float.Parse of ToString uses the
                             // current culture.
-                            tmpAnswer.ImageWidth = tmpAnswer.CallSizeAnswer.CallWidth.DisplayName.Equals("Custom", StringComparison.OrdinalIgnoreCase) ? tmpAnswer.ImageWidth : Convert.ToDouble(GeneralMath.ConvertMillimetersToInches(float.Parse(tmpAnswer.ImageWidth.ToString())));
-                            tmpAnswer.ImageHeight = tmpAnswer.CallSizeAnswer.CallHeight.DisplayName.Equals("Custom", StringComparison.OrdinalIgnoreCase) ? tmpAnswer.ImageHeight : Convert.ToDouble(GeneralMath.ConvertMillimetersToInches(float.Parse(tmpAnswer.ImageHeight.ToString())));
+                            tmpAnswer.ImageWidth = tmpAnswer.CallSizeAnswer.WidthAnswer.DisplayName.Equals("Custom", StringComparison.OrdinalIgnoreCase) ? tmpAnswer.ImageWidth : Convert.ToDouble(GeneralMath.ConvertMillimetersToInches(float.Parse(tmpAnswer.ImageWidth.ToString())));
+                            tmpAnswer.ImageHeight = tmpAnswer.CallSizeAnswer.HeightAnswer.DisplayName.Equals("Custom", StringComparison.OrdinalIgnoreCase) ? tmpAnswer.ImageHeight : Convert.ToDouble(GeneralMath.ConvertMillimetersToInches(float.Parse(tmpAnswer.ImageHeight.ToString())));
                         }
 
                         // The control is created for null cells too, so header text can be

@@ -340,7 +340,7 @@ namespace WeltaRia.DECGraphic
                 foreach (QuestionInformation oQuestionInfo in SectionInformation.SubQuestions)
                 {
                     QuestionControlWPF oQuestionControl = AddQuestionControlFromQuestionInfo(SectionUIControl, null, oQuestionInfo, Level);
-                    if (oQuestionInfo.QuestionClass == QuestionClasses.SpecialOrder)
+                    if (oQuestionInfo.QuestionClass == QuestionClass.SpecialOrder)
                     {
                         // If more than one special order question exists, the last one built wins.
                         SpecialOrderQuestion = oQuestionControl;

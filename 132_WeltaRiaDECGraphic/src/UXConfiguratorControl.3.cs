@@ -18,7 +18,7 @@ namespace WeltaRia.DECGraphic
 {
     public partial class UXConfiguratorControl : UserControl, IUnitIsCompleteDisplayHost
     {
-        private void RefreshLeftHandSideSections(bool AutoAdvance, bool AfterDisplaySubconfigurator, QuestionSelectedScrollBehavior ScrollBehavior, string TargetDimension)
+        private void RefreshLeftHandSideSections(bool AutoAdvance = false, bool AfterDisplaySubconfigurator = false, QuestionSelectedScrollBehavior scrollBehavior = QuestionSelectedScrollBehavior.BringIntoView, string TargetDimension = null)
         {
             // Cleared before the sections are rebuilt. Building the question controls presumably
             // sets bits here again, and UpdateLegendIcons reads the result after all sections are
@@ -116,7 +116,7 @@ namespace WeltaRia.DECGraphic
 
             // Must run after SelectedWindowIDs is assigned, because it reads them. The returned
             // flag decides whether the product selection section is built at all.
-            bool blnLegacySelectedWindowsetSet = BusinessLogicDEC.DetermineSelectedWindowset(WindowGroup, SubconfiguratorContextInformation != null, SelectedWindowIDs, ref _selectedWindowset, ref _selectedWindowsetIndex);
+            bool blnLegacySelectedWindowsetSet = BusinessLogicDEC.DetermineSelectedWindowset(WindowGroup, SubconfiguratorContextInformation != null, SelectedWindowIDs, out _selectedWindowset, out _selectedWindowsetIndex);
 
             ProductSelectionSection = null;
             // Hidden first, so that the button stays collapsed even if the permission check below
@@ -377,7 +377,7 @@ namespace WeltaRia.DECGraphic
             // though its control has been removed.
             if (!SkipQuestionSelectionOnRefresh)
             {
-                SelectAppropriateQuestion(oQuestionInfoForReselection, AutoAdvance, TargetDimension, ScrollBehavior);
+                SelectAppropriateQuestion(oQuestionInfoForReselection, AutoAdvance, TargetDimension, scrollBehavior);
             }
         }
 
@@ -724,8 +724,8 @@ namespace WeltaRia.DECGraphic
             }
         }
 
-        private QuestionControlWPF FindQuestion(Guid GuidIdentifier, bool IsDimension, QuestionClass QuestionClass, string QuestionDisplayName, string SectionHeader,
-            AWindowset Windowset)
+        private QuestionControlWPF FindQuestion(Guid GuidIdentifier, bool IsDimension, QuestionClass QuestionClass, string QuestionDisplayName, string SectionHeader = null,
+            AWindowset Windowset = null)
         {
             QuestionControlWPF oRetVal = null;
 

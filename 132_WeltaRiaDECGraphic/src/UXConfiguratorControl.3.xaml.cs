@@ -65,7 +65,7 @@ namespace WeltaRia.DECGraphic
                 // Recommendations are fetched here, before the reset, so that
                 // SetAnswersForStandardSizeRecommendations can use them near the end of this
                 // method.
-                m_recommendations = BusinessLogic.ConfigurationHelper.GetStandardSizeRecommendationCollection(QuestionInformation.QuestionInfo.Windowset, StandardSizeRecommendationAnswers.Dispatcher);
+                m_recommendations = ConfigurationHelper.GetStandardSizeRecommendationCollection(QuestionInformation.QuestionInfo.Windowset, StandardSizeRecommendationAnswers.Dispatcher);
 
                 UseSSEnterByLooksTable = true;
             }
@@ -141,7 +141,7 @@ namespace WeltaRia.DECGraphic
 
                 // Part-selection questions hand off to SetInSelectPartMode and return early. None
                 // of the answer building, previews or vent handling below runs for them.
-                if (this.QuestionUsesSelectPartMode(QuestionInformation))
+                if (QuestionUsesSelectPartMode(QuestionInformation))
                 {
                     QuestionInformation.UpdateAnswerText(this.Configuration.ConfiguratorAppConfig.PartsAnswerImageDisplayName, string.Empty);
                     QuestionInformation.Selected = true;
@@ -176,7 +176,7 @@ namespace WeltaRia.DECGraphic
 
                 int nBrandIDForQuestion = QuestionInformation.QuestionInfo.BrandID;
 
-                bool bIsNomenclatureBrand = this.Configuration.IsNomenclatureBrand(nBrandIDForQuestion);
+                bool bIsNomenclatureBrand = ConfigurationSessionHelper.IsNomenclatureBrand(this.Configuration, nBrandIDForQuestion);
 
                 // Nomenclature brands always show the unanswered choice, whatever the app config
                 // says.
@@ -301,7 +301,7 @@ namespace WeltaRia.DECGraphic
                         int nTokenID = 0;
                         // Uses the token of the first windowset that has a positive TokenID. If
                         // none has one, 0 is passed on.
-                        foreach (ZALDETIA.CommonLibrary.AWindowset oWS in this.WindowGroup.WindowSets)
+                        foreach (AWindowset oWS in this.WindowGroup.WindowSets)
                         {
                             if (oWS.TokenID > 0)
                             {
@@ -619,7 +619,7 @@ namespace WeltaRia.DECGraphic
                                         {
                                             bool bHasError;
                                             string strCustomAnswerText;
-                                            this.SetNomenclatureResultCount(QuestionInformation.QuestionInfo, answer, this.GetNomenclatureWindowGroup(), this._nomenclatureBrandIDFilterAnswer, this.Configuration.AllDataAccess, NomenclatureRoles.SearchOrAccessories, out bHasError, out strCustomAnswerText);
+                                            SetNomenclatureResultCount(QuestionInformation.QuestionInfo, answer, this.GetNomenclatureWindowGroup(), this._nomenclatureBrandIDFilterAnswer, this.Configuration.AllDataAccess, NomenclatureRoles.SearchOrAccessories, out bHasError, out strCustomAnswerText);
                                             if (bHasError)
                                                 oCurrent.IsEnabled = false;
                                             if (strCustomAnswerText != null)
@@ -692,7 +692,7 @@ namespace WeltaRia.DECGraphic
                             // both of its IDs are Guid.Empty.
                             foreach (BaseAnswerControlWPF current in lstAnswerControls)
                             {
-                                if (current.AnswerTag.CallSizeAnswer.CallWidth.ID == currentWidthDimAnswer && current.AnswerTag.CallSizeAnswer.CallHeight.ID == currentHeightDimAnswer)
+                                if (current.AnswerTag.CallSizeAnswer.WidthAnswer.ID == currentWidthDimAnswer && current.AnswerTag.CallSizeAnswer.HeightAnswer.ID == currentHeightDimAnswer)
                                 {
                                     current.Selected = true;
                                     answerControlToSelect = current;
@@ -1022,7 +1022,7 @@ namespace WeltaRia.DECGraphic
             if (QuestionInformation != null
                 && QuestionInformation.QuestionInfo.Question != null
                 && QuestionInformation.QuestionInfo.Question.BackendName == FEATURE_SEARCH_BACKEND_NAME
-                && this.Configuration.IsNomenclatureBrand(this.CurrentConfigurationBrandID))
+                && ConfigurationSessionHelper.IsNomenclatureBrand(this.Configuration, this.CurrentConfigurationBrandID))
             {
                 this.wrapPanelFeatureSearchTips.Visibility = Visibility.Visible;
             }
@@ -1049,7 +1049,7 @@ namespace WeltaRia.DECGraphic
                 oWindowQ.GrilleEngine.SetupSteps();
                 alPostLightsPoints = oWindowQ.GrilleEngine.GetConnectionPointsWindow(oWindowQ);
 
-                PointList points4;
+                GrilleConnectionPoints points4;
                 bool userCancelled = false;
                 bool doContinue = true;
                 // The picker is shown again for each point until Finish is pressed or every

@@ -97,7 +97,7 @@ namespace WeltaRia.DECGraphic
         {
             public WindowGroupCloneSnapshot WindowGroupSnapShot { get; set; }
             public Data.IAppDataAccess DataAccess { get; set; }
-            public WeltaRia.BusinessLogic.IStandardSizeRecommendationCollection SizeRecommendations { get; set; }
+            public IStandardSizeRecommendationCollection SizeRecommendations { get; set; }
             public ObservableCollectionAsync<IStandardSizeRecommendation> PrevRecs { get; set; }
         }
 
@@ -109,7 +109,7 @@ namespace WeltaRia.DECGraphic
         {
             public WindowGroupCloneSnapshot WindowGroupSnapShot { get; set; }
             public Data.IAppDataAccess DataAccess { get; set; }
-            public WeltaRia.BusinessLogic.IStandardSizeRecommendationCollection SizeRecommendationsToValidate { get; set; }
+            public IStandardSizeRecommendationCollection SizeRecommendationsToValidate { get; set; }
             public IStandardSizeRecommendationCollection ValidatedRecommendations { get; set; }
         }
         #endregion

@@ -188,7 +188,7 @@ namespace WeltaRia.DECGraphic
 
 
 			AnswerTag oSelectedAnswerTag = null;
-			AnswerTagList oAnswerTagList = ItemBusinessLogic.GetAnswersForProductSelectionQuestion(QuestionInformation.QuestionInfo, ref oSelectedAnswerTag, CurrentProductTree, QuickCodeList, Configuration.AllDataAccess, oQuestionSectionInformation);
+			AnswerTagList oAnswerTagList = ItemBusinessLogic.GetAnswersForProductSelectionQuestion(QuestionInformation.QuestionInfo, out oSelectedAnswerTag, CurrentProductTree, QuickCodeList, Configuration.AllDataAccess, oQuestionSectionInformation);
 			foreach (AnswerTag oAnswerTag in oAnswerTagList)
 			{
 				AnswerControlWPF oAnswerControl = CreateAnswerControl(QuestionInformation, false);
@@ -326,7 +326,7 @@ namespace WeltaRia.DECGraphic
 		#endregion
 
 		#region CreateAnswerControl
-		private AnswerControlWPF CreateAnswerControl(QuestionControlWPF questionControl, bool displayHover)
+		private AnswerControlWPF CreateAnswerControl(QuestionControlWPF questionControl, bool displayHover = false)
 		{
 			AnswerControlWPF oAnswerControl = new AnswerControlWPF(Configuration, displayHover, false, null, null, null, null);
 
@@ -453,7 +453,7 @@ namespace WeltaRia.DECGraphic
 				}
 
 				//We have now engaged configurator clicking.
-				TentativeInitialConfigurationMethod = InitialConfigurationMethods.Overview;
+				TentativeInitialConfigurationMethod = ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods.Overview;
 			}
 
 			// The index is read before the section is rebuilt, because the rebuild replaces the
@@ -567,7 +567,7 @@ namespace WeltaRia.DECGraphic
 						//React to user having finished selecting the windows.
 						bool mullsAdded = false;
 						var workingWindowGroup = WindowGroup;
-						AddFormBusinessLogic.RunLogicForWindowSetAdd(ref mullsAdded, ref workingWindowGroup, ProductSelectionWindowset, EUnitType.System, null, Guid.Empty, m_oOriginalEditWindowGroup);
+						AddFormBusinessLogic.RunLogicForWindowSetAdd(out mullsAdded, ref workingWindowGroup, ProductSelectionWindowset, EUnitType.System, null, Guid.Empty, m_oOriginalEditWindowGroup);
 						if (mullsAdded)
 						{
 							SetWindowGroup(workingWindowGroup, false);
@@ -640,7 +640,7 @@ namespace WeltaRia.DECGraphic
 					{
 						//This scenario will occur in the style-first workflow 
 						//to make force-different breakouts work.
-						oNodeCollection = new TreeNodeList(SelectedQuestion.QuestionInfo.TreeNodeAnswers);
+						oNodeCollection = new TreeNodeList(SelectedQuestion.QuestionInfo.TreeNodeAnswers.Cast<TreeNode>());
 					}
 					gridQuickCode.Visibility = QuickCodeUILogic.LoadQuickCodes(oNodeCollection, SelectedQuestion.QuestionInfo.BrandID)
 						? Visibility.Visible
@@ -651,7 +651,7 @@ namespace WeltaRia.DECGraphic
 			return createActionType;
 		}
 
-		private void SelectAnswer(ISelectedAnswerWPF oSource, AnsweredBy answeredBy)
+		private void SelectAnswer(ISelectedAnswerWPF oSource, AnsweredBy answeredBy = AnsweredBy.User)
 		{
 			SelectAnswer(oSource, false, answeredBy);
 		}
@@ -715,7 +715,7 @@ namespace WeltaRia.DECGraphic
 			// tracked and the answer is applied, so that both act on that group.
 			if (ChangeWindowGroupIfNomenclatureSection(SelectedQuestion))
 			{
-				SetInNomenclatureMode(reloadAllDataOnce: false, forceOpenConfiguration: true);
+				SetInNomenclatureMode(false, false);
 			}
 
 			if (oSource != null && SelectedQuestion != null)

@@ -19,6 +19,8 @@ using System.Windows.Controls.Primitives;
 
 namespace WeltaRia.DECGraphic
 {
+    using Point = System.Windows.Point;
+
     /// <summary>
     /// Interaction logic for UXConfiguratorControl.xaml
     /// </summary>
@@ -65,7 +67,7 @@ namespace WeltaRia.DECGraphic
                 BeforeStackingRulesDisplayedParameters oBeforeStackingRulesDisplayedParameters = null;
                 AddFormBusinessLogic.PerformStackingSetup(this.WindowGroup, chosenWindowSet, CurrentProductTree.LowerWindowset, out oNearMull, out oBeforeStackingRulesDisplayedParameters);
 
-                WeltaRia.UI.StackingRules oForm = new WeltaRia.UI.StackingRules(chosenWindowSet, oNearMull, Configuration.ConfiguratorAppConfig, new BusinessLogic.NumericDisplayParameters(this.Configuration.DisplayMeasurementType, this.NumericDisplayParameters.BackendMeasurementType, ZALDETIA.CommonLibrary.CommonFunctions.GetTolerance(ZALDETIA.CommonLibrary.MeasurementTypesFractionTolerance.Sixty4ths)), oBeforeStackingRulesDisplayedParameters);
+                WeltaRia.UI.StackingRules oForm = new WeltaRia.UI.StackingRules(chosenWindowSet, oNearMull, Configuration.ConfiguratorAppConfig, new BusinessLogic.NumericDisplayParameters(this.Configuration.DisplayMeasurementType, this.NumericDisplayParameters.BackendMeasurementType, CommonFunctions.GetTolerance(ZALDETIA.CommonLibrary.MeasurementTypesFractionTolerance.Sixty4ths)), oBeforeStackingRulesDisplayedParameters);
                 oForm.Icon = this.Configuration.FormIcon;
 
                 //Show the form only when not hidden and when there is a choice that needs to be made
@@ -124,7 +126,7 @@ namespace WeltaRia.DECGraphic
                     UpdateCloseButtonText();
                     ShowOrHideAdditionalButton();
 
-                    List<BusinessLogic.WindowAndMull> lWindowsAndMull = WeltaRia.BusinessLogic.BusinessLogicDEC.GetWindowsAndMullIDsForWindowset(chosenWindowSet);
+                    List<Guid> lWindowsAndMull = WeltaRia.BusinessLogic.BusinessLogicDEC.GetWindowsAndMullIDsForWindowset(chosenWindowSet);
                     SetInDECMode(false, lWindowsAndMull, false, false, false);
                 }
                 else
@@ -134,15 +136,15 @@ namespace WeltaRia.DECGraphic
                     this.WindowGroup.WindowSets.Remove(chosenWindowSet);
                 }
             }
-            else if (CurrentProductTree.MullingWorkflow == BusinessLogic.MullingWorkflows.SideBySideStacking)
+            else if (CurrentProductTree.MullingWorkflow == MullingWorkflows.SideBySideStacking)
             {
                 Cursor oOldCursor = Mouse.OverrideCursor;
                 Mouse.OverrideCursor = Cursors.Wait;
                 try
                 {
                     //Perform the actual stacking
-                    if (BusinessLogic.ConfigurationHelper.PerformSideBySideStackingLogic(chosenWindowSet, false, -1, CurrentProductTree.SelectedMullingSites, false, null,
-                        BusinessLogic.BeforeStackingRulesDisplayedParameters.StackingRulesMode.Unknown, AddFormBusinessLogic, WindowGroup, Configuration,
+                    if (ConfigurationHelper.PerformSideBySideStackingLogic(chosenWindowSet, false, -1, CurrentProductTree.SelectedMullingSites, false, null,
+                        BeforeStackingRulesDisplayedParameters.StackingRulesMode.Unknown, AddFormBusinessLogic, WindowGroup, Configuration,
                         NumericDisplayParameters))
                     {
                         WindowGroup.StackingInProgress = false;
@@ -172,7 +174,7 @@ namespace WeltaRia.DECGraphic
                             chosenWindowSet.SourceAssessment = TQWinAssessmentTypes.Nomenclature;//Windows saved from the nomenclature assessment keep the nomenclature status.
                         }
 
-                        List<WindowAndMull> lWindowsAndMull = BusinessLogicDEC.GetWindowsAndMullIDsForWindowset(chosenWindowSet);
+                        List<Guid> lWindowsAndMull = BusinessLogicDEC.GetWindowsAndMullIDsForWindowset(chosenWindowSet);
                         SetInDECMode(false, lWindowsAndMull, false, false, false, null, failedLimits);
                     }
                 }
@@ -601,7 +603,7 @@ namespace WeltaRia.DECGraphic
         {
             bool usePKImagesFolderForOverlayImages = false;
             string assemblyCurrentFolder = Directory.GetParent(Assembly.GetEntryAssembly().Location).ToString();
-            string globalSettingUsePKImagesFolderForOverlayImages = Configuration.CenterpointApplicationObject.DataAccess.GetGlobalSetting(WeltaRia.BusinessLogic.GlobalSettings.UsePKImagesFolderForOverlayImages.ToString());
+            string globalSettingUsePKImagesFolderForOverlayImages = Configuration.CenterpointApplicationObject.DataAccess.GetGlobalSetting("UsePKImagesFolderForOverlayImages");
             if (!String.IsNullOrEmpty(globalSettingUsePKImagesFolderForOverlayImages))
             {
                 // A setting that is missing or cannot be parsed leaves the flag false, which

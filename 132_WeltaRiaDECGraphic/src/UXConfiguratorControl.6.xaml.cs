@@ -24,6 +24,8 @@ using System.Windows.Forms.Integration;
 
 namespace WeltaRia.DECGraphic
 {
+    using Point = System.Windows.Point;
+
     public partial class UXConfiguratorControl : UserControl, IUnitIsCompleteDisplayHost
     {
         /// <summary>

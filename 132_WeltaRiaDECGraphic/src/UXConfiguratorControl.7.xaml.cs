@@ -148,7 +148,7 @@ namespace WeltaRia.DECGraphic
 				tbAdvancedAnswersHeader.Style = UIHelper.GetStyle(StyleTarget.TextBlock, "AdvancedAnswersHeader", CurrentStyles);
 				butClearAnswers.Style = UIHelper.GetStyle(StyleTarget.Button, "ClearAnswers", CurrentStyles);
 				cboAdvancedAnswerSort.Style = UIHelper.GetStyle(StyleTarget.ComboBox, "AdvancedAnswersSort", CurrentStyles);
-				Style style2 = UIHelper.GetStyle(StyleTarget.ComboBoxItem, "AdvancedAnswersSortOption", CurrentStyles);
+				Style style2 = UIHelper.GetStyle(StyleTarget.ComboboxItem, "AdvancedAnswersSortOption", CurrentStyles);
 				// Every item in the sort combo box must be a ComboBoxItem, or this cast throws.
 				foreach (object obj in cboAdvancedAnswerSort.Items)
 				{

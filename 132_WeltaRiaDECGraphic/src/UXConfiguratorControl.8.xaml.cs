@@ -40,7 +40,7 @@ namespace WeltaRia.DECGraphic
         /// <param name="ForNewLine">Is this for a new Line.</param>
         /// <param name="SelectedImageIDs">The IDs of the images to select.</param>
         /// <param name="FirstTimeForConfiguration">True if this is the first time that we've been in DEC for the current configuration session.</param>
-        private void SetInDECMode(bool ForNewLine, List<Guid> SelectedImageIDs, bool FirstTimeForConfiguration, bool IsFinishAndCopy, bool applyingFavorite, bool? applyLineDefaults = null, LimitationList nomenclatureMessages = null)
+        private void SetInDECMode(bool ForNewLine = false, List<Guid> SelectedImageIDs = null, bool FirstTimeForConfiguration = false, bool IsFinishAndCopy = false, bool applyingFavorite = false, bool? applyLineDefaults = null, LimitationList nomenclatureMessages = null)
         #endregion Documentation Header
         {
 
@@ -52,17 +52,17 @@ namespace WeltaRia.DECGraphic
             // Special time tracking is recorded only once per configuration session, and only when
             // an initial method was chosen. The tentative method is cleared below either way, so
             // later calls cannot record it again.
-            if (FirstTimeForConfiguration && TentativeInitialConfigurationMethod != ZALDETIA.CommonLibrary.InitialConfigurationMethods.None)
+            if (FirstTimeForConfiguration && TentativeInitialConfigurationMethod != ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods.None)
             {
                 // we need to do some special configuration time tracking - see bug #6132
-                if (TentativeInitialConfigurationMethod == ZALDETIA.CommonLibrary.InitialConfigurationMethods.GuidedProductSelection)
+                if (TentativeInitialConfigurationMethod == ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods.GuidedProductSelection)
                 {
                     m_iSelectedGuidedProductSelectionNodeID = GetCurrentGuidedProductSelectionLeafNodeID();
                     // Zero means no leaf node was reached, so the method stays plain
                     // GuidedProductSelection rather than the per-unit variant.
                     if (m_iSelectedGuidedProductSelectionNodeID != 0)
                     {
-                        TentativeInitialConfigurationMethod = ZALDETIA.CommonLibrary.InitialConfigurationMethods.GuidedProductSelectionForThisUnit;
+                        TentativeInitialConfigurationMethod = ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods.GuidedProductSelectionForThisUnit;
                     }
                 }
 
@@ -71,7 +71,7 @@ namespace WeltaRia.DECGraphic
 
             // Always reset, even when nothing was promoted above, so a later re-entry starts from
             // None.
-            TentativeInitialConfigurationMethod = ZALDETIA.CommonLibrary.InitialConfigurationMethods.None;
+            TentativeInitialConfigurationMethod = ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods.None;
 
             if (ForNewLine)
             {
@@ -113,7 +113,7 @@ namespace WeltaRia.DECGraphic
                             }
                         }
                     }
-                    BusinessLogicDEC.BetweenInitialProductSelectionAndDEC(WindowGroup, productSelectionWindowGroup, ref OriginalLimitations, Configuration.SpecialOrderUnitByDefault, ref m_iWindowPreferencesUsed, ref m_iGrillePreferencesUsed, Role, changeList, null, applyingFavorite);
+                    BusinessLogicDEC.BetweenInitialProductSelectionAndDEC(WindowGroup, productSelectionWindowGroup, out OriginalLimitations, Configuration.SpecialOrderUnitByDefault, ref m_iWindowPreferencesUsed, ref m_iGrillePreferencesUsed, Role, changeList, null, applyingFavorite);
                 }
                 catch (Exception er)
                 {
@@ -258,7 +258,7 @@ namespace WeltaRia.DECGraphic
                 TabsAndMessagesControl.TabsVisibilityToggled += new RoutedEventHandler(TabsAndMessagesControl_VisibilityToggled);
                 //LimitationMessages control. Raise a new handler to listen to the double
                 //click on the limitation in order to take appropiate action.
-                TabsAndMessagesControl.LimitationDoubleClick += new ZALDETIA.UI.MessageEventHandlerWPF(LimitationContainer_LimitationDoubleClick);
+                TabsAndMessagesControl.LimitationDoubleClick += new MessageEventHandlerWPF(LimitationContainer_LimitationDoubleClick);
 
                 // Placed in row 6 spanning three columns of gridRightSideDisplay, so it depends on
                 // that grid's row and column layout.
@@ -418,7 +418,7 @@ namespace WeltaRia.DECGraphic
             this.CallHeightDimensionUsesDiffersBreakout = false;
         }
 
-        private void SetDrawingAnswersTabsSectionsVisibility(bool? DisplayTabs)
+        private void SetDrawingAnswersTabsSectionsVisibility(bool? DisplayTabs = null)
         {
             bool showTabs = false;
 
@@ -509,7 +509,7 @@ namespace WeltaRia.DECGraphic
             UpdateProductPhotos();
         }
 
-        private void LimitationContainer_LimitationDoubleClick(WeltaRia.BusinessLogic.QandA.Limitations MessageSource)
+        private void LimitationContainer_LimitationDoubleClick(Limitations MessageSource)
         {
             this.HandleLimitationContainerDoubleClick(MessageSource);
         }

@@ -183,7 +183,7 @@ namespace WeltaRia.DECGraphic
 
         #endregion Setting Up Strings and Controls from Load
 
-        public void Initialize(CombinedProductSelectionAndDECConfiguration Configuration, WeltaRia.BusinessLogic.ConfigurationSessionContexts Context, Selection.SubconfiguratorContextInformation SubconfiguratorContextInformation, CombinedProductSelectionAndDEC ParentForm)
+        public void Initialize(CombinedProductSelectionAndDECConfiguration Configuration, WeltaRia.BusinessLogic.ConfigurationSessionContexts Context, SubconfiguratorContextInformation SubconfiguratorContextInformation, CombinedProductSelectionAndDEC ParentForm)
         {
 
             // Each Initialize starts with fresh size information.
@@ -260,7 +260,7 @@ namespace WeltaRia.DECGraphic
             this.QuestionObjects = new Queue<QuestionControlWPF>();
 
             // setup the requisite styles.   Apply them to the objects in the visual tree which are present when we initialize
-            this.EnsureStyleDictionaryBuilt(false, Configuration.User, Configuration.ConfiguratorAppConfig.Brands);
+            EnsureStyleDictionaryBuilt(false, Configuration.User, Configuration.ConfiguratorAppConfig.Brands);
             ApplyStyles(true);
 
             InitializeAdvancedAnswerSortOptions();
@@ -426,7 +426,7 @@ namespace WeltaRia.DECGraphic
             butFinishAndCopy.Visibility = finishCopyButtonVisibility;
             butFinishAndNext.Visibility = finishNextButtonVisibility;
 
-            WeltaRia.BusinessLogic.ConfigurationHelper.SetupClearAnswersButton(new WeltaRia.BusinessLogic.ClearAnswersButtonSetupParams(false, this.IsSubconfigurator, true, this.Context, Configuration.ReadOnly, Configuration.UsingProductList), butClearAnswers);
+            ConfigurationHelper.SetupClearAnswersButton(new ClearAnswersButtonSetupParams(false, this.IsSubconfigurator, true, this.Context, Configuration.ReadOnly, Configuration.UsingProductList), butClearAnswers);
 
             // disable the finish buttons when the configurator is read only
             if (this.SubconfiguratorContextInformation == null)

@@ -100,12 +100,12 @@ namespace WeltaRia.DECGraphic
         /// The initial configuration method that has actually been completed, as opposed to the
         /// tentative method below.
         /// </summary>
-        private ZALDETIA.CommonLibrary.InitialConfigurationMethods CompletedInitialConfigurationMethod { get; set; }
+        private ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods CompletedInitialConfigurationMethod { get; set; }
         /// <summary>
         /// Public so that the host can set the intended initial configuration method before it is
         /// carried out and recorded as completed.
         /// </summary>
-        public ZALDETIA.CommonLibrary.InitialConfigurationMethods TentativeInitialConfigurationMethod { get; set; }
+        public ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods TentativeInitialConfigurationMethod { get; set; }
         #endregion
 
         #region Business Logic
@@ -489,6 +489,9 @@ namespace WeltaRia.DECGraphic
         /// collapsed.
         /// </summary>
         private double m_glTabMessageRowlHeight;
+        // The height the tab row keeps for its header strip when collapsed, and the least height of the unit drawing row.
+        private const double c_dMinTabHeaderHeight = 25;
+        private const double c_dMinRowUnitDrawingModeHeight = 100;
         /// <summary>
         /// The relative widths of the left and right sides are saved as a pair, so a splitter
         /// layout can be restored in proportion and not in pixels.
@@ -523,7 +526,6 @@ namespace WeltaRia.DECGraphic
         /// A Windows Forms timer ticks on the UI thread, so its handler can touch WPF controls
         /// without dispatching.
         /// </summary>
-        private System.Windows.Forms.Timer m_oPreviewResetTimer;
         private WeltaRia.BusinessLogic.AnswerTag _nomenclatureBrandIDFilterAnswer;
         /// <summary>
         /// Snapshots of earlier questions and answers, kept for comparison with the current

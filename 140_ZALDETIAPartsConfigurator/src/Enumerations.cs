@@ -147,6 +147,8 @@ namespace ZALDETIA.PartsConfigurator
         // Named by 128 (the parts tree form).
         InventorySelectionTool = 3, ProductCatalog = 4,
         // Members the configurator's screens name (appended).
-        UseAdditionalCharges = 5
+        UseAdditionalCharges = 5,
+        // Named by the parts configurator (099): the classic parts tree, whose configurable parts are stock unit configurations.
+        Classic = 6
     }
 }

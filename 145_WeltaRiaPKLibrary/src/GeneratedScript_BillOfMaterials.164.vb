@@ -241,7 +241,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
         ' This tests the product type on oWind itself, so it runs for every window regardless of
         ' assembly or earlier rules.
-        bDoInstruction = (oWind.iPType = ProductTypes.Window)
+        bDoInstruction = (oWind.ProductType = ProductTypes.Window)
         If bDoInstruction Then
 
             ' Any result from the earlier rules, including error text, is passed on as rc and may

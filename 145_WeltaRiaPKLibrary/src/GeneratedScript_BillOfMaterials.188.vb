@@ -240,7 +240,7 @@ Inherits NonCS_BillOfMaterials
                 ' The custom condition result is cached on winProps, and the CFNotSet flag is
                 ' cleared right after. It is therefore evaluated at most once per winProps
                 ' instance.
-                winProps.CF_DoesAssemblyNameContainExteriorRow = NonCS_BillOfMaterials.CustomCondition("DoesAssemblyNameContainExteriorRow", _
+                winProps.CF_DoesAssemblyNameContainExteriorRow = CustomCondition("DoesAssemblyNameContainExteriorRow", _
                     New NonCS_BillOfMaterials.CustomBOMValueConditionParam(oAttributes))
                 winProps.CFNotSet_DoesAssemblyNameContainExteriorRow = False
             End If
@@ -257,7 +257,7 @@ Inherits NonCS_BillOfMaterials
                     ' The "Interior" name check shares one cache with the "Thermo Exterior Single
                     ' Interior" branch below, so only the first of them to run calls
                     ' CustomCondition.
-                    winProps.CF_DoesAssemblyNameContainInteriorRow = NonCS_BillOfMaterials.CustomCondition("DoesAssemblyNameContainInteriorRow", _
+                    winProps.CF_DoesAssemblyNameContainInteriorRow = CustomCondition("DoesAssemblyNameContainInteriorRow", _
                         New NonCS_BillOfMaterials.CustomBOMValueConditionParam(oAttributes))
                     winProps.CFNotSet_DoesAssemblyNameContainInteriorRow = False
                 End If
@@ -270,7 +270,7 @@ Inherits NonCS_BillOfMaterials
             If ConditionOK Then
                 'Check to see if the Assembly Name contains the text specified in the text-box ("Interior").
                 If winProps.CFNotSet_DoesAssemblyNameContainInteriorRow Then
-                    winProps.CF_DoesAssemblyNameContainInteriorRow = NonCS_BillOfMaterials.CustomCondition("DoesAssemblyNameContainInteriorRow", _
+                    winProps.CF_DoesAssemblyNameContainInteriorRow = CustomCondition("DoesAssemblyNameContainInteriorRow", _
                         New NonCS_BillOfMaterials.CustomBOMValueConditionParam(oAttributes))
                     winProps.CFNotSet_DoesAssemblyNameContainInteriorRow = False
                 End If
@@ -443,7 +443,7 @@ Inherits NonCS_BillOfMaterials
         If ConditionOK Then
             'IsQuestVisibleDoorPanel(Glass Size)
             If winProps.CFNotSet_isQuestVisibleDoorPanelGlassSize Then
-                winProps.CF_isQuestVisibleDoorPanelGlassSize = NonCS_BillOfMaterials.CustomCondition("isQuestVisibleDoorPanel|GlassSize", _
+                winProps.CF_isQuestVisibleDoorPanelGlassSize = CustomCondition("isQuestVisibleDoorPanel|GlassSize", _
                     New NonCS_BillOfMaterials.CustomBOMValueConditionParam(oAttributes))
                 winProps.CFNotSet_isQuestVisibleDoorPanelGlassSize = False
             End If

@@ -36,7 +36,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             ' The customer's stain colour answer becomes the key for the lookup, not the value
             ' itself.
             WorkTable = CSRuleVariableValue(oRule, New RuleVariable("QV28_ColorFinish_InteriorStainColorAnswer", RuleVariableTypes.Alpha, winProps.QV28_ColorFinish_InteriorStainColorAnswer, RuleSections.Result, "Color / Finish", "Interior Stain Color"))
-            windowAttributeValue = WeltaRia.VSAPKLibrary.DataAccess.LookupAttribute(WorkTable, "", "", "460")
+            windowAttributeValue = DataAccess.LookupAttribute(WorkTable, "", "", "460")
             rc = windowAttributeValue
             AddHistoryLogEntryLookupTableRule(61933, rc, AssemblyID, InstructionID, -1, -1, NonCS_BillOfMaterials.BomHistoryActions.Create, NonCS_BillOfMaterials.BomHistoryTargets.WindowAttribute, "Stain Door Interior Color")
         End If
@@ -47,7 +47,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         If CSRuleVariableValue(oRule, New RuleVariable("QV27_UnitType_SlabMaterialAnswer", RuleVariableTypes.Alpha, winProps.QV27_UnitType_SlabMaterialAnswer, RuleSections.Condition, "Unit Type", "Slab Material")) = "Fiberglass" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV26_ColorFinish_StainingmodeAnswer", RuleVariableTypes.Alpha, winProps.QV26_ColorFinish_StainingmodeAnswer, RuleSections.Condition, "Color / Finish", "Staining mode")) = "Factory Staining" AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV25_ColorFinish_StainAnswer", RuleVariableTypes.Alpha, winProps.QV25_ColorFinish_StainAnswer, RuleSections.Condition, "Color / Finish", "Stain")) = "Yes (Interior and Exterior)" Then
             oRule.SetLookupProperties(396, 461, "Stain Factory Colors")
             WorkTable = CSRuleVariableValue(oRule, New RuleVariable("QV29_ColorFinish_FactoryStainColorAnswer", RuleVariableTypes.Alpha, winProps.QV29_ColorFinish_FactoryStainColorAnswer, RuleSections.Result, "Color / Finish", "Factory Stain Color"))
-            windowAttributeValue = WeltaRia.VSAPKLibrary.DataAccess.LookupAttribute(WorkTable, "", "", "461")
+            windowAttributeValue = DataAccess.LookupAttribute(WorkTable, "", "", "461")
             rc = windowAttributeValue
             AddHistoryLogEntryLookupTableRule(61934, rc, AssemblyID, InstructionID, -1, -1, NonCS_BillOfMaterials.BomHistoryActions.Create, NonCS_BillOfMaterials.BomHistoryTargets.WindowAttribute, "Stain Factory Colors")
         End If
@@ -105,7 +105,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         If CSRuleVariableValue(rule, New RuleVariable("QV2_ColorFinish_PaintAnswer", RuleVariableTypes.Alpha, winProps.QV2_ColorFinish_PaintAnswer, RuleSections.Condition, "Color / Finish", "Paint")) = "Yes (Exterior and Interior Same)" Then
             rule.SetLookupProperties(68, 88, "Paint Color")
             WorkTable = CSRuleVariableValue(rule, New RuleVariable("QV4_ColorFinish_PaintColorAnswer", RuleVariableTypes.Alpha, winProps.QV4_ColorFinish_PaintColorAnswer, RuleSections.Result, "Color / Finish", "Paint Color"))
-            WorkColumn = WeltaRia.VSAPKLibrary.DataAccess.LookupAttribute(WorkTable, "", "", "88")
+            WorkColumn = DataAccess.LookupAttribute(WorkTable, "", "", "88")
             windowAttributeValue = WorkColumn
             AddHistoryLogEntryLookupTableRule(61397, windowAttributeValue, AssemblyID, InstructionID, -1, -1, NonCS_BillOfMaterials.BomHistoryActions.Create, NonCS_BillOfMaterials.BomHistoryTargets.WindowAttribute, "Paint Color")
         End If
@@ -117,7 +117,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         If CSRuleVariableValue(rule, New RuleVariable("QV5_ColorFinish_InteriorPaintColorAnswer", RuleVariableTypes.Alpha, winProps.QV5_ColorFinish_InteriorPaintColorAnswer, RuleSections.Condition, "Color / Finish", "Interior Paint Color")) = "Interior painted all same color" Then
             rule.SetLookupProperties(69, 89, "Paint Interior Color")
             WorkTable = CSRuleVariableValue(rule, New RuleVariable("QV6_ColorFinish_InteriorColorAnswer", RuleVariableTypes.Alpha, winProps.QV6_ColorFinish_InteriorColorAnswer, RuleSections.Result, "Color / Finish", "Interior Color"))
-            WorkColumn = WeltaRia.VSAPKLibrary.DataAccess.LookupAttribute(WorkTable, "", "", "89")
+            WorkColumn = DataAccess.LookupAttribute(WorkTable, "", "", "89")
             windowAttributeValue = WorkColumn
             AddHistoryLogEntryLookupTableRule(61398, windowAttributeValue, AssemblyID, InstructionID, -1, -1, NonCS_BillOfMaterials.BomHistoryActions.Create, NonCS_BillOfMaterials.BomHistoryTargets.WindowAttribute, "Paint Interior Color")
         End If
@@ -129,7 +129,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         If CSRuleVariableValue(rule, New RuleVariable("QV5_ColorFinish_InteriorPaintColorAnswer", RuleVariableTypes.Alpha, winProps.QV5_ColorFinish_InteriorPaintColorAnswer, RuleSections.Condition, "Color / Finish", "Interior Paint Color")) = "Interior painted different colors" Then
             rule.SetLookupProperties(392, 456, "Paint Interior Kick Panel Color")
             WorkTable = CSRuleVariableValue(rule, New RuleVariable("QV7_ColorFinish_InteriorKickPanelColorAnswer", RuleVariableTypes.Alpha, winProps.QV7_ColorFinish_InteriorKickPanelColorAnswer, RuleSections.Result, "Color / Finish", "Interior Kick Panel Color"))
-            WorkColumn = WeltaRia.VSAPKLibrary.DataAccess.LookupAttribute(WorkTable, "", "", "456")
+            WorkColumn = DataAccess.LookupAttribute(WorkTable, "", "", "456")
             windowAttributeValue = WorkColumn
             AddHistoryLogEntryLookupTableRule(61399, windowAttributeValue, AssemblyID, InstructionID, -1, -1, NonCS_BillOfMaterials.BomHistoryActions.Create, NonCS_BillOfMaterials.BomHistoryTargets.WindowAttribute, "Paint Interior Kick Panel Color")
         End If

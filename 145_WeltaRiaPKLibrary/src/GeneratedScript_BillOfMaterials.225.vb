@@ -28,7 +28,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             ' of the running value between steps, and each step re-parses it.
             rc = sSH 'we have to initialize this value for all following RCs
 
-            AddHistoryLogEntryVirtualFunctionRule(58975, rc, AssemblyID, InstructionID, , , _
+            AddHistoryLogEntryVirtualFunctionRule(58975, rc, AssemblyID, InstructionID, -1, -1, _
                 BomHistoryActions.GetValue, BomHistoryTargets.CurrentInstruction, _
                 "Get Other Assembly Instruction Value", New String() {"Current Assembly", _
                 "Slab Height"})
@@ -56,7 +56,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
             ' Each step logs the value after its own step, so the history shows the value at every
             ' stage.
-            AddHistoryLogEntryVirtualFunctionRule(58976, rc, AssemblyID, InstructionID, , , _
+            AddHistoryLogEntryVirtualFunctionRule(58976, rc, AssemblyID, InstructionID, -1, -1, _
                 BomHistoryActions.Subtract_CurrentInstruction_By, BomHistoryTargets.CurrentInstruction, _
                 "Get Other Assembly Instruction Value", New String() {"Current Assembly", _
                 "Noble Panel #1 Cut Out Height"})
@@ -75,7 +75,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
                 rc = String.Format(m_sError, (58977), "subtract from")
             End If
 
-            AddHistoryLogEntryVirtualFunctionRule(58977, rc, AssemblyID, InstructionID, , , _
+            AddHistoryLogEntryVirtualFunctionRule(58977, rc, AssemblyID, InstructionID, -1, -1, _
                 BomHistoryActions.Subtract_CurrentInstruction_By, BomHistoryTargets.CurrentInstruction, _
                 "Get Other Assembly Instruction Value", New String() {"Current Assembly", _
                 "Noble Panel #2 Cut Out Height"})
@@ -94,7 +94,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
                 rc = String.Format(m_sError, (58978), "subtract from")
             End If
 
-            AddHistoryLogEntryVirtualFunctionRule(58978, rc, AssemblyID, InstructionID, , , _
+            AddHistoryLogEntryVirtualFunctionRule(58978, rc, AssemblyID, InstructionID, -1, -1, _
                 BomHistoryActions.Subtract_CurrentInstruction_By, BomHistoryTargets.CurrentInstruction, _
                 "Get Other Assembly Instruction Value", New String() {"Current Assembly", _
                 "Noble Panel #3 Cut Out Height"})
@@ -191,7 +191,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
                 rc = String.Format(m_sError, (58983), "add to")
             End If
 
-            AddHistoryLogEntryVirtualFunctionRule(58983, rc, AssemblyID, InstructionID, , , _
+            AddHistoryLogEntryVirtualFunctionRule(58983, rc, AssemblyID, InstructionID, -1, -1, _
                 BomHistoryActions.Add_Value_To, BomHistoryTargets.CurrentInstruction, _
                 "Get Other Assembly Instruction Value", New String() {"Current Assembly", _
                 "Noble Panel #1 Cut Out Height"})
@@ -251,7 +251,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             sValue = sRcValue
 
             ' This is logged under rule 58985 as a plain GetValue on the current instruction.
-            AddHistoryLogEntryVirtualFunctionRule(58985, sValue, AssemblyID, InstructionID, , , _
+            AddHistoryLogEntryVirtualFunctionRule(58985, sValue, AssemblyID, InstructionID, -1, -1, _
                 BomHistoryActions.GetValue, BomHistoryTargets.CurrentInstruction, _
                 "Get Other Assembly Instruction Value", New String() {"Current Assembly", _
                 "Noble Panel #2 Cut Out Width"})
@@ -307,7 +307,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             sValue = sRcValue
 
             ' This is logged under rule 58986. It is the only history entry for this instruction.
-            AddHistoryLogEntryVirtualFunctionRule(58986, sValue, AssemblyID, InstructionID, , , _
+            AddHistoryLogEntryVirtualFunctionRule(58986, sValue, AssemblyID, InstructionID, -1, -1, _
                 BomHistoryActions.GetValue, BomHistoryTargets.CurrentInstruction, _
                 "Get Other Assembly Instruction Value", New String() {"Current Assembly", _
                 "Noble Panel #2 Cut Out Height"})

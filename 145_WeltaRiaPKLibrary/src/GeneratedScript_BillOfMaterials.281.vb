@@ -340,7 +340,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         If winProps.iPType <> ProductTypes.INTDoor AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_SlabMaterialAnswer", RuleVariableTypes.QuestionAnswer, winProps.QV2_UnitType_SlabMaterialAnswer, RuleSections.Condition, "Unit Type", "Slab Material")) = "Steel" Then
             oRule.SetLookupProperties(24, 44, "Panel Slab Styles Code")
             LookupValue = CSRuleVariableValue(oRule, New RuleVariable("QV6_DoorPanel_SteelSlabStyleAnswer", RuleVariableTypes.QuestionAnswer, winProps.QV6_DoorPanel_SteelSlabStyleAnswer, RuleSections.Action, "Door Panel", "Steel Slab Style"))
-            sInstructions = DataAccess.LookupAttribute(LookupValue, , , "44")
+            sInstructions = DataAccess.LookupAttribute(LookupValue, "", "", "44")
             rc = rc & sInstructions
             AddHistoryLogEntryLookupTableRule(45420, rc, AssemblyID, InstructionID, , , BomHistoryActions.Change, BomHistoryTargets.ValueText, "Panel Slab Styles Code")
         End If
@@ -357,7 +357,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         If winProps.iPType <> ProductTypes.INTDoor AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_SlabMaterialAnswer", RuleVariableTypes.QuestionAnswer, winProps.QV2_UnitType_SlabMaterialAnswer, RuleSections.Condition, "Unit Type", "Slab Material")) = "Fiberglass" Then
             oRule.SetLookupProperties(383, 447, "Fiberglass Slab Style codes")
             LookupValue = CSRuleVariableValue(oRule, New RuleVariable("QV7_DoorPanel_FiberglassSlabStyleAnswer", RuleVariableTypes.QuestionAnswer, winProps.QV7_DoorPanel_FiberglassSlabStyleAnswer, RuleSections.Action, "Door Panel", "Fiberglass Slab Style"))
-            sInstructions = DataAccess.LookupAttribute(LookupValue, , , "447")
+            sInstructions = DataAccess.LookupAttribute(LookupValue, "", "", "447")
             rc = rc & sInstructions
             AddHistoryLogEntryLookupTableRule(60515, rc, AssemblyID, InstructionID, , , BomHistoryActions.Change, BomHistoryTargets.ValueText, "Fiberglass Slab Style codes")
         End If
@@ -380,7 +380,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
            AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_SlabMaterialAnswer", RuleVariableTypes.QuestionAnswer, winProps.QV2_UnitType_SlabMaterialAnswer, RuleSections.Condition, "Unit Type", "Slab Material")) = "Steel" Then
             oRule.SetLookupProperties(284, 330, "Panel Slab Styles Codes Sidelite ")
             LookupValue = CSRuleVariableValue(oRule, New RuleVariable("QV11_SidelitePanel_SteelSideliteStyleAnswer", RuleVariableTypes.QuestionAnswer, winProps.QV11_SidelitePanel_SteelSideliteStyleAnswer, RuleSections.Action, "Sidelite Panel", "Steel Sidelite Style"))
-            sInstructions = DataAccess.LookupAttribute(LookupValue, , , "330")
+            sInstructions = DataAccess.LookupAttribute(LookupValue, "", "", "330")
             rc = rc & sInstructions
             AddHistoryLogEntryLookupTableRule(45421, rc, AssemblyID, InstructionID, , , BomHistoryActions.Change, BomHistoryTargets.ValueText, "Panel Slab Styles Codes Sidelite ")
         End If
@@ -402,7 +402,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
            AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_SlabMaterialAnswer", RuleVariableTypes.QuestionAnswer, winProps.QV2_UnitType_SlabMaterialAnswer, RuleSections.Condition, "Unit Type", "Slab Material")) = "Fiberglass" Then
             oRule.SetLookupProperties(382, 444, "Fiberglass Sidelite Style Codes")
             LookupValue = CSRuleVariableValue(oRule, New RuleVariable("QV12_SidelitePanel_FiberglassSideliteStyleAnswer", RuleVariableTypes.QuestionAnswer, winProps.QV12_SidelitePanel_FiberglassSideliteStyleAnswer, RuleSections.Action, "Sidelite Panel", "Fiberglass Sidelite Style"))
-            sInstructions = DataAccess.LookupAttribute(LookupValue, , , "444")
+            sInstructions = DataAccess.LookupAttribute(LookupValue, "", "", "444")
             rc = rc & sInstructions
             AddHistoryLogEntryLookupTableRule(60517, rc, AssemblyID, InstructionID, , , BomHistoryActions.Change, BomHistoryTargets.ValueText, "Fiberglass Sidelite Style Codes")
         End If

@@ -18,11 +18,11 @@ Partial Public Class GeneratedScript_BillOfMaterials
         vSourceQID1 = 0
         vSourceQID2 = 0
 
-        oRule.SetMainProperties(89647, 0, 835, 0, 0, 0, "", "", 0, 0)
+        oRule.SetMainProperties(89647, 0, 835, 0, 0, 0)
         ' Only an exact "6 5/8"" answer loads the jamb width. For any other answer, the
         ' subtractions below work on the rc passed in by the caller. Example: width 6.625 and base
         ' jamb depth 4.5 give 6.625 - 4.5 - 0.25 = 1.875.
-        If CType(CSRuleVariableValue(oRule, New RuleVariable("QV2_Frame_JambWidthAnswer", VariableTypes.QV_VariableTypes, winProps.QV2_Frame_JambWidthAnswer, "Frame", "Jamb Width")), String) = "6 5/8""" Then
+        If CType(CSRuleVariableValue(oRule, New RuleVariable("QV2_Frame_JambWidthAnswer", RuleVariableTypes.Question, winProps.QV2_Frame_JambWidthAnswer, RuleSections.Condition, "Frame", "Jamb Width")), String) = "6 5/8""" Then
             sSourceQID = GetWindowQuestionCurrentFloatValue(oAttributes, "Frame", "Jamb Width")
             rc = sSourceQID
 
@@ -66,11 +66,11 @@ Partial Public Class GeneratedScript_BillOfMaterials
             AddHistoryLogEntryStandardValueRule(89410, rc, AssemblyID, InstructionID, -1, -1, BomHistoryActions.bhaSubtractNumbers, BomHistoryTargets.bhtWindow, "0.25")
         End If
 
-        oRule.SetMainProperties(89654, 0, 835, 0, 0, 0, "", "", 0, 0)
+        oRule.SetMainProperties(89654, 0, 835, 0, 0, 0)
         ' The band excludes 8.25 and includes 9.75, and 2.25 is added only inside it. CDbl raises
         ' an exception if the custom width value cannot be converted to a number. Example: 1.875
         ' with a width of 9.75 becomes 4.125.
-        If CDbl(CSRuleVariableValue(oRule, New RuleVariable("QV4_Frame_CustomJambOverallWidthFloatValue", VariableTypes.QV_VariableTypes, winProps.QV4_Frame_CustomJambOverallWidthFloatValue, "Frame", "Custom Jamb Overall Width"))) > 8.25 AndAlso CDbl(CSRuleVariableValue(oRule, New RuleVariable("QV4_Frame_CustomJambOverallWidthFloatValue", VariableTypes.QV_VariableTypes, winProps.QV4_Frame_CustomJambOverallWidthFloatValue, "Frame", "Custom Jamb Overall Width"))) <= 9.75 Then
+        If CDbl(CSRuleVariableValue(oRule, New RuleVariable("QV4_Frame_CustomJambOverallWidthFloatValue", RuleVariableTypes.Question, winProps.QV4_Frame_CustomJambOverallWidthFloatValue, RuleSections.Condition, "Frame", "Custom Jamb Overall Width"))) > 8.25 AndAlso CDbl(CSRuleVariableValue(oRule, New RuleVariable("QV4_Frame_CustomJambOverallWidthFloatValue", RuleVariableTypes.Question, winProps.QV4_Frame_CustomJambOverallWidthFloatValue, RuleSections.Condition, "Frame", "Custom Jamb Overall Width"))) <= 9.75 Then
             sSourceQID = "2.25"
             If FormatAsSingle(rc, vSourceQID1) Then
                 If FormatAsSingle(sSourceQID, vSourceQID2) Then
@@ -224,10 +224,10 @@ Partial Public Class GeneratedScript_BillOfMaterials
             AddHistoryLogEntryStandardValueRule(70846, rc, AssemblyID, InstructionID, -1, -1, BomHistoryActions.bhaSubtractNumbers, BomHistoryTargets.bhtWindow, "0.0625")
         End If
 
-        oRule.SetMainProperties(70848, 0, 836, 0, 0, 0, "", "", 0, 0)
+        oRule.SetMainProperties(70848, 0, 836, 0, 0, 0)
         ' Only the exact answer "PVC Capped Inside" takes off the second 0.0625. Any other answer
         ' leaves the first result.
-        If CType(CSRuleVariableValue(oRule, New RuleVariable("QV2_Frame_InteriorFrameMaterialAnswer", VariableTypes.QV_VariableTypes, winProps.QV2_Frame_InteriorFrameMaterialAnswer, "Frame", "Interior Frame Material")), String) = "PVC Capped Inside" Then
+        If CType(CSRuleVariableValue(oRule, New RuleVariable("QV2_Frame_InteriorFrameMaterialAnswer", RuleVariableTypes.Question, winProps.QV2_Frame_InteriorFrameMaterialAnswer, RuleSections.Condition, "Frame", "Interior Frame Material")), String) = "PVC Capped Inside" Then
             sSourceQID = "0.0625"
             If FormatAsSingle(rc, vSourceQID1) Then
                 If FormatAsSingle(sSourceQID, vSourceQID2) Then
@@ -387,8 +387,8 @@ Partial Public Class GeneratedScript_BillOfMaterials
             AddHistoryLogEntryStandardValueRule(70836, rc, AssemblyID, InstructionID, -1, -1, BomHistoryActions.bhaSubtractNumbers, BomHistoryTargets.bhtWindow, "1.875")
         End If
 
-        oRule.SetMainProperties(70850, 0, 837, 0, 0, 0, "", "", 0, 0)
-        If CType(CSRuleVariableValue(oRule, New RuleVariable("QV2_Frame_InteriorFrameMaterialAnswer", VariableTypes.QV_VariableTypes, winProps.QV2_Frame_InteriorFrameMaterialAnswer, "Frame", "Interior Frame Material")), String) = "PVC Capped Inside" Then
+        oRule.SetMainProperties(70850, 0, 837, 0, 0, 0)
+        If CType(CSRuleVariableValue(oRule, New RuleVariable("QV2_Frame_InteriorFrameMaterialAnswer", RuleVariableTypes.Question, winProps.QV2_Frame_InteriorFrameMaterialAnswer, RuleSections.Condition, "Frame", "Interior Frame Material")), String) = "PVC Capped Inside" Then
             sSourceQID = "0.0625"
             If FormatAsSingle(rc, vSourceQID1) Then
                 If FormatAsSingle(sSourceQID, vSourceQID2) Then

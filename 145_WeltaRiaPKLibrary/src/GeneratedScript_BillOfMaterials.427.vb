@@ -77,7 +77,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             VariableValue = CSRuleVariableValue(bomRule, New RuleVariable("QV4_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Question, myWindow.QV4_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.BaseColor, "Base Color", "Exterior Aluminum Base Color"))
             ' The returned lookup string is appended as it is. For example, if it returns "X",
             ' the code so far becomes "BH__X".
-            tempValue = WeltaRia.VSAPKLibrary.DataAccess.LookupAttribute(VariableValue, "", "", "501")
+            tempValue = DataAccess.LookupAttribute(VariableValue, "", "", "501")
             sCurrentPartID = sCurrentPartID & tempValue
 
             AddHistoryLogEntryLookupTableRule(87346, sCurrentPartID, AssemblyID, -1, PartID, -1, PKLibrary.NonCS_BillOfMaterials.BomHistoryActions.BOM_LookupTable, PKLibrary.NonCS_BillOfMaterials.BomHistoryTargets.Part, "Slider Wide Sash Aluminum Color Codes")
@@ -206,7 +206,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             bomRule.SetLookupProperties(413, 501, "Slider Wide Sash Aluminum Color Codes")
             VariableValue = CSRuleVariableValue(bomRule, New RuleVariable("QV4_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Question, myWindow.QV4_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.BaseColor, "Base Color", "Exterior Aluminum Base Color"))
             ' The returned lookup string is appended as it is, right after "BH__".
-            tempValue = WeltaRia.VSAPKLibrary.DataAccess.LookupAttribute(VariableValue, "", "", "501")
+            tempValue = DataAccess.LookupAttribute(VariableValue, "", "", "501")
             sCurrentPartID = sCurrentPartID & tempValue
 
             AddHistoryLogEntryLookupTableRule(87353, sCurrentPartID, AssemblyID, -1, PartID, -1, PKLibrary.NonCS_BillOfMaterials.BomHistoryActions.BOM_LookupTable, PKLibrary.NonCS_BillOfMaterials.BomHistoryTargets.Part, "Slider Wide Sash Aluminum Color Codes")
@@ -357,7 +357,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             ' their own QV4 member. Keep this name tied to WindowInfo_WNPC456.
             VariableValue = CSRuleVariableValue(bomRule, New RuleVariable("QV2_BaseColor_ExteriorAluminumBaseColorAnswer", RuleVariableTypes.Question, myWindow.QV2_BaseColor_ExteriorAluminumBaseColorAnswer, RuleSections.BaseColor, "Base Color", "Exterior Aluminum Base Color"))
             ' The returned string is appended as it is, between "BH__" and "TCH".
-            tempValue = WeltaRia.VSAPKLibrary.DataAccess.LookupAttribute(VariableValue, "", "", "501")
+            tempValue = DataAccess.LookupAttribute(VariableValue, "", "", "501")
             sCurrentPartID = sCurrentPartID & tempValue
 
             ' This entry is logged under 68622, the number set on bomRule just above, and

@@ -80,7 +80,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
 
             ' The rule variable value is the key looked up in table "462". Whatever the lookup
             ' returns, including an empty string, is appended as it is.
-            Value = WeltaRia.VSAPKLibrary.DataAccess.LookupAttribute(OtherVariables, String.Empty, String.Empty, "462")
+            Value = DataAccess.LookupAttribute(OtherVariables, String.Empty, String.Empty, "462")
             FuncResults &= Value
             AddHistoryLogEntryLookupTableRule(50124, FuncResults, AssemblyID, -1, PartID, -1, BomHistoryActions.SingleValueSuccess, BomHistoryTargets.Window, "Frame WeatherStrip Color Code NEW")
 
@@ -98,7 +98,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             CurrentBOMRule.SetLookupProperties(335, 382, "Frame PVC Color Code (EntranceDoor)")
             OtherVariables = CSRuleVariableValue(CurrentBOMRule, New RuleVariable("QV4_ColorFinish_FrameOptionsColorAnswer", RuleVariableTypes.SystemVariable, WindowInfo.QV4_ColorFinish_FrameOptionsColorAnswer, RuleSections.Parameters, "Color / Finish", "Frame Options Color"))
 
-            Value = WeltaRia.VSAPKLibrary.DataAccess.LookupAttribute(OtherVariables, String.Empty, String.Empty, "382")
+            Value = DataAccess.LookupAttribute(OtherVariables, String.Empty, String.Empty, "382")
             FuncResults &= Value
             AddHistoryLogEntryLookupTableRule(50127, FuncResults, AssemblyID, -1, PartID, -1, BomHistoryActions.SingleValueSuccess, BomHistoryTargets.Window, "Frame PVC Color Code (EntranceDoor)")
 
@@ -205,7 +205,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             CurrentBOMRule.SetLookupProperties(397, 462, "Frame WeatherStrip Color Code NEW")
             OtherVariables = CSRuleVariableValue(CurrentBOMRule, New RuleVariable("QV2_Frame_WeatherstripColorAnswer", RuleVariableTypes.SystemVariable, WindowInfo.QV2_Frame_WeatherstripColorAnswer, RuleSections.Parameters, "Frame", "Weatherstrip Color"))
 
-            Value = WeltaRia.VSAPKLibrary.DataAccess.LookupAttribute(OtherVariables, String.Empty, String.Empty, "462")
+            Value = DataAccess.LookupAttribute(OtherVariables, String.Empty, String.Empty, "462")
             FuncResults &= Value
             AddHistoryLogEntryLookupTableRule(50125, FuncResults, AssemblyID, -1, PartID, -1, BomHistoryActions.SingleValueSuccess, BomHistoryTargets.Window, "Frame WeatherStrip Color Code NEW")
 
@@ -221,7 +221,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             CurrentBOMRule.SetLookupProperties(335, 382, "Frame PVC Color Code (EntranceDoor)")
             OtherVariables = CSRuleVariableValue(CurrentBOMRule, New RuleVariable("QV4_ColorFinish_FrameOptionsColorAnswer", RuleVariableTypes.SystemVariable, WindowInfo.QV4_ColorFinish_FrameOptionsColorAnswer, RuleSections.Parameters, "Color / Finish", "Frame Options Color"))
 
-            Value = WeltaRia.VSAPKLibrary.DataAccess.LookupAttribute(OtherVariables, String.Empty, String.Empty, "382")
+            Value = DataAccess.LookupAttribute(OtherVariables, String.Empty, String.Empty, "382")
             FuncResults &= Value
             AddHistoryLogEntryLookupTableRule(50128, FuncResults, AssemblyID, -1, PartID, -1, BomHistoryActions.SingleValueSuccess, BomHistoryTargets.Window, "Frame PVC Color Code (EntranceDoor)")
 

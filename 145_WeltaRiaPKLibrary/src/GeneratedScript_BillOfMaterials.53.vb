@@ -14,7 +14,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
 		With New WindowInfo_WNAIE717(SourceWindow)
 			'Handle Rules 
 
-			If Not (AssemblyID <> 79 OrElse .QV2_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside") AndAlso Not .HasOutswingMainWindow OrElse Not (AssemblyID <> 124 OrElse .QV2_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside") AndAlso Not .HasOutswingMainWindow OrElse Not (AssemblyID <> 13 OrElse .QV2_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside") OrElse Not (AssemblyID <> 79 OrElse .QV3_Frame_ExteriorFrameMaterialAnswer = "PVC") AndAlso .HasOutswingMainWindow OrElse Not (AssemblyID <> 124 OrElse .QV3_Frame_ExteriorFrameMaterialAnswer = "PVC") AndAlso .HasOutswingMainWindow Then
+			If Not (AssemblyID <> 79 OrElse .QV2_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside") AndAlso Not CustomCondition("HasOutswingMainWindow", New CustomWindowBOMExclusionConditionParam(SourceWindow)) OrElse Not (AssemblyID <> 124 OrElse .QV2_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside") AndAlso Not CustomCondition("HasOutswingMainWindow", New CustomWindowBOMExclusionConditionParam(SourceWindow)) OrElse Not (AssemblyID <> 13 OrElse .QV2_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside") OrElse Not (AssemblyID <> 79 OrElse .QV3_Frame_ExteriorFrameMaterialAnswer = "PVC") AndAlso CustomCondition("HasOutswingMainWindow", New CustomWindowBOMExclusionConditionParam(SourceWindow)) OrElse Not (AssemblyID <> 124 OrElse .QV3_Frame_ExteriorFrameMaterialAnswer = "PVC") AndAlso CustomCondition("HasOutswingMainWindow", New CustomWindowBOMExclusionConditionParam(SourceWindow)) Then
 				' Not binds before AndAlso, and AndAlso before OrElse. So this removes assembly 79
 				' or 124 when the interior isn't "PVC Capped Inside" on a non-outswing window,
 				' assembly 13 when the interior isn't PVC capped whatever the swing, and assembly
@@ -32,7 +32,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
 		With New WindowInfo_WNAIE718(SourceWindow)
 			'Handle Rules 
 
-			If Not (AssemblyID <> 13 OrElse .QV2_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside") OrElse .A11I517C1 OrElse (.A11I517C2 AndAlso .A11I481Cas) OrElse (Not .A15I709Cs AndAlso Not .A16I709Cs) Then
+			If Not (AssemblyID <> 13 OrElse .QV2_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside") OrElse CustomCondition("A11I517C1", New CustomWindowBOMExclusionConditionParam(SourceWindow)) OrElse (CustomCondition("A11I517C2", New CustomWindowBOMExclusionConditionParam(SourceWindow)) AndAlso CustomCondition("A11I481Cas", New CustomWindowBOMExclusionConditionParam(SourceWindow))) OrElse (Not CustomCondition("A15I709Cs", New CustomWindowBOMExclusionConditionParam(SourceWindow)) AndAlso Not CustomCondition("A16I709Cs", New CustomWindowBOMExclusionConditionParam(SourceWindow))) Then
 				' Only the first branch checks the assembly. The flag branches remove the
 				' instruction for any assembly, including when A15I709Cs and A16I709Cs are both
 				' false.
@@ -49,7 +49,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
 		With New WindowInfo_WNAIE719(SourceWindow)
 			'Handle Rules 
 
-			If Not (AssemblyID <> 13 OrElse .QV2_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside") OrElse .A11I517C1 OrElse .A11I517C2 OrElse (.A11I517C3 AndAlso .A11I482Cas) OrElse (.A11I517C3 AndAlso .A11I483Cas) OrElse (Not .A15I709Cs AndAlso Not .A16I709Cs) Then
+			If Not (AssemblyID <> 13 OrElse .QV2_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside") OrElse CustomCondition("A11I517C1", New CustomWindowBOMExclusionConditionParam(SourceWindow)) OrElse CustomCondition("A11I517C2", New CustomWindowBOMExclusionConditionParam(SourceWindow)) OrElse (CustomCondition("A11I517C3", New CustomWindowBOMExclusionConditionParam(SourceWindow)) AndAlso CustomCondition("A11I482Cas", New CustomWindowBOMExclusionConditionParam(SourceWindow))) OrElse (CustomCondition("A11I517C3", New CustomWindowBOMExclusionConditionParam(SourceWindow)) AndAlso CustomCondition("A11I483Cas", New CustomWindowBOMExclusionConditionParam(SourceWindow))) OrElse (Not CustomCondition("A15I709Cs", New CustomWindowBOMExclusionConditionParam(SourceWindow)) AndAlso Not CustomCondition("A16I709Cs", New CustomWindowBOMExclusionConditionParam(SourceWindow))) Then
 				' As in case 718, only the first branch is tied to assembly 13, and the others
 				' apply to every assembly.
 				bReturnCode = False
@@ -65,7 +65,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
 		With New WindowInfo_WNAIE720(SourceWindow)
 			'Handle Rules 
 
-			If Not (AssemblyID <> 13 OrElse .QV2_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside") OrElse .A11I517C1 OrElse .A11I517C2 OrElse .A11I517C3 OrElse .A11I482Cas OrElse (Not .A16I709Cs AndAlso Not .A15I709Cs) Then
+			If Not (AssemblyID <> 13 OrElse .QV2_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside") OrElse CustomCondition("A11I517C1", New CustomWindowBOMExclusionConditionParam(SourceWindow)) OrElse CustomCondition("A11I517C2", New CustomWindowBOMExclusionConditionParam(SourceWindow)) OrElse CustomCondition("A11I517C3", New CustomWindowBOMExclusionConditionParam(SourceWindow)) OrElse CustomCondition("A11I482Cas", New CustomWindowBOMExclusionConditionParam(SourceWindow)) OrElse (Not CustomCondition("A16I709Cs", New CustomWindowBOMExclusionConditionParam(SourceWindow)) AndAlso Not CustomCondition("A15I709Cs", New CustomWindowBOMExclusionConditionParam(SourceWindow))) Then
 				bReturnCode = False
 				AddHistoryLogEntryFilterRule(62885, CStr(bReturnCode), AssemblyID, InstructionID, -1, -1, BomHistoryActions.Deleted, BomHistoryTargets.Other)
 			End If
@@ -115,7 +115,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             ' This runs last and can undo any re-add. Inswing removes left panels on assembly 16
             ' and right panels on 15, and outswing swaps them. A center panel removes the
             ' instruction for any assembly.
-            If (AssemblyID = 16 AndAlso .QV8_UnitType_MullingConstructionMethodAnswer = "Box to Box - Modular" AndAlso .QV9_UnitType_SwingOrientationAnswer = "Inswing" AndAlso .A11I652Cleft) OrElse (.QV8_UnitType_MullingConstructionMethodAnswer = "Box to Box - Modular" AndAlso .QV9_UnitType_SwingOrientationAnswer = "Inswing" AndAlso .A11I652Ccenter) OrElse (AssemblyID = 15 AndAlso .QV8_UnitType_MullingConstructionMethodAnswer = "Box to Box - Modular" AndAlso .QV9_UnitType_SwingOrientationAnswer = "Inswing" AndAlso .A11I652Cright) OrElse (AssemblyID = 15 AndAlso .QV8_UnitType_MullingConstructionMethodAnswer = "Box to Box - Modular" AndAlso .QV9_UnitType_SwingOrientationAnswer = "Outswing" AndAlso .A11I652Cleft) OrElse (.QV8_UnitType_MullingConstructionMethodAnswer = "Box to Box - Modular" AndAlso .QV9_UnitType_SwingOrientationAnswer = "Outswing" AndAlso .A11I652Ccenter) OrElse (AssemblyID = 16 AndAlso .QV8_UnitType_MullingConstructionMethodAnswer = "Box to Box - Modular" AndAlso .QV9_UnitType_SwingOrientationAnswer = "Outswing" AndAlso .A11I652Cright) Then
+            If (AssemblyID = 16 AndAlso .QV8_UnitType_MullingConstructionMethodAnswer = "Box to Box - Modular" AndAlso .QV9_UnitType_SwingOrientationAnswer = "Inswing" AndAlso CustomCondition("A11I652Cleft", New CustomWindowBOMExclusionConditionParam(SourceWindow))) OrElse (.QV8_UnitType_MullingConstructionMethodAnswer = "Box to Box - Modular" AndAlso .QV9_UnitType_SwingOrientationAnswer = "Inswing" AndAlso CustomCondition("A11I652Ccenter", New CustomWindowBOMExclusionConditionParam(SourceWindow))) OrElse (AssemblyID = 15 AndAlso .QV8_UnitType_MullingConstructionMethodAnswer = "Box to Box - Modular" AndAlso .QV9_UnitType_SwingOrientationAnswer = "Inswing" AndAlso CustomCondition("A11I652Cright", New CustomWindowBOMExclusionConditionParam(SourceWindow))) OrElse (AssemblyID = 15 AndAlso .QV8_UnitType_MullingConstructionMethodAnswer = "Box to Box - Modular" AndAlso .QV9_UnitType_SwingOrientationAnswer = "Outswing" AndAlso CustomCondition("A11I652Cleft", New CustomWindowBOMExclusionConditionParam(SourceWindow))) OrElse (.QV8_UnitType_MullingConstructionMethodAnswer = "Box to Box - Modular" AndAlso .QV9_UnitType_SwingOrientationAnswer = "Outswing" AndAlso CustomCondition("A11I652Ccenter", New CustomWindowBOMExclusionConditionParam(SourceWindow))) OrElse (AssemblyID = 16 AndAlso .QV8_UnitType_MullingConstructionMethodAnswer = "Box to Box - Modular" AndAlso .QV9_UnitType_SwingOrientationAnswer = "Outswing" AndAlso CustomCondition("A11I652Cright", New CustomWindowBOMExclusionConditionParam(SourceWindow))) Then
                 bReturnCode = False
                 AddHistoryLogEntryFilterRule(61313, CStr(bReturnCode), AssemblyID, InstructionID, -1, -1, BomHistoryActions.Deleted, BomHistoryTargets.Other)
 			End If

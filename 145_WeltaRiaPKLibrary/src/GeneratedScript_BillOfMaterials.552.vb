@@ -110,7 +110,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
                     num1 = num1 * num2
                     ' Only the final product is rounded, so the divide result logged under 82563
                     ' is unrounded.
-                    num1 = Round(num1, 0.01, Ceiling)
+                    num1 = Round(num1, 0.01, RoundingDirections.Up)
                     rc = SingleToString(num1)
                 Else
                     rc = s1
@@ -719,7 +719,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
 			' Rounding happens before the GetValue entry is written, so the log shows the rounded
 			' height. Text that does not parse is logged and passed on as read.
 			If FormatAsSingle(lValue, dblValue1) Then
-				lValue = SingleToString(Round(dblValue1, 1.0F, Closest))
+				lValue = SingleToString(Round(dblValue1, 1.0F, RoundingDirections.Closest))
 			End If
 			AddHistoryLogEntryVirtualFunctionRule(51818, lValue, AssemblyID, -1, PartID, -1, BomHistoryActions.GetValue, BomHistoryTargets.Quantity, "Get Dimension Value (Window)", "Frame Height")
 			

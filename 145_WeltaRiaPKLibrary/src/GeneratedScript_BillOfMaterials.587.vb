@@ -190,7 +190,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' The first matching assembly (17, 30, 31 or 32), always with part 79, decides inclusion.
         ' The later blocks run only while bDoPart is still False. The answer literal must match
         ' the stored answer text exactly, including its spelling, or the note is never added.
-        bDoPart = AssemblyID = 17 AndAlso PartID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer", QuestionNumType, winProps.QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer, RuleSections.NoSectionType, "Hardware", "Slab Prep for Door Closer/Panic Bar")) = "Prep to Recieve Panic Bar"
+        bDoPart = AssemblyID = 17 AndAlso PartID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer", RuleVariableTypes.Question, winProps.QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer, RuleSections.NoSectionType, "Hardware", "Slab Prep for Door Closer/Panic Bar")) = "Prep to Recieve Panic Bar"
         If bDoPart Then
             ' The custom condition is evaluated at most once per winProps. Its result is stored
             ' and the NotSet flag is cleared, so every later block and rule reuses the cached
@@ -215,7 +215,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         ' was suppressed by a custom condition. In that second case it re-reads the cached flags
         ' and reaches the same result.
         If Not bDoPart Then
-            bDoPart = AssemblyID = 30 AndAlso PartID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer", QuestionNumType, winProps.QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer, RuleSections.NoSectionType, "Hardware", "Slab Prep for Door Closer/Panic Bar")) = "Prep to Recieve Panic Bar"
+            bDoPart = AssemblyID = 30 AndAlso PartID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer", RuleVariableTypes.Question, winProps.QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer, RuleSections.NoSectionType, "Hardware", "Slab Prep for Door Closer/Panic Bar")) = "Prep to Recieve Panic Bar"
             If bDoPart Then
                 If winProps.CFNotSet_AcI621Cf Then
                     winProps.CF_AcI621Cf = CustomCondition("AcI621Cf", New CustomBOMValueConditionParam(oAttributes))
@@ -232,7 +232,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             End If
         End If
         If Not bDoPart Then
-            bDoPart = AssemblyID = 31 AndAlso PartID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer", QuestionNumType, winProps.QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer, RuleSections.NoSectionType, "Hardware", "Slab Prep for Door Closer/Panic Bar")) = "Prep to Recieve Panic Bar"
+            bDoPart = AssemblyID = 31 AndAlso PartID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer", RuleVariableTypes.Question, winProps.QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer, RuleSections.NoSectionType, "Hardware", "Slab Prep for Door Closer/Panic Bar")) = "Prep to Recieve Panic Bar"
             If bDoPart Then
                 If winProps.CFNotSet_AcI621Cf Then
                     winProps.CF_AcI621Cf = CustomCondition("AcI621Cf", New CustomBOMValueConditionParam(oAttributes))
@@ -249,7 +249,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             End If
         End If
         If Not bDoPart Then
-            bDoPart = AssemblyID = 32 AndAlso PartID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer", QuestionNumType, winProps.QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer, RuleSections.NoSectionType, "Hardware", "Slab Prep for Door Closer/Panic Bar")) = "Prep to Recieve Panic Bar"
+            bDoPart = AssemblyID = 32 AndAlso PartID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer", RuleVariableTypes.Question, winProps.QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer, RuleSections.NoSectionType, "Hardware", "Slab Prep for Door Closer/Panic Bar")) = "Prep to Recieve Panic Bar"
             If bDoPart Then
                 If winProps.CFNotSet_AcI621Cf Then
                     winProps.CF_AcI621Cf = CustomCondition("AcI621Cf", New CustomBOMValueConditionParam(oAttributes))
@@ -281,7 +281,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         oRule.SetMainProperties(60272, 0, 0, 0, 417, 0)
         ' This test compares the same question as rule 60271 against a different answer. Only one
         ' of "- PANIC BAR" and "- DOOR CLOSER & PANIC BAR" can therefore be appended.
-        bDoPart = AssemblyID = 17 AndAlso PartID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer", QuestionNumType, winProps.QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer, RuleSections.NoSectionType, "Hardware", "Slab Prep for Door Closer/Panic Bar")) = "Prep to Recieve Door Closer and Panic Bar"
+        bDoPart = AssemblyID = 17 AndAlso PartID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer", RuleVariableTypes.Question, winProps.QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer, RuleSections.NoSectionType, "Hardware", "Slab Prep for Door Closer/Panic Bar")) = "Prep to Recieve Door Closer and Panic Bar"
         If bDoPart Then
             If winProps.CFNotSet_AcI621Cf Then
                 winProps.CF_AcI621Cf = CustomCondition("AcI621Cf", New CustomBOMValueConditionParam(oAttributes))
@@ -297,7 +297,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             bDoPart = Not winProps.CF_AcI621Csa
         End If
         If Not bDoPart Then
-            bDoPart = AssemblyID = 30 AndAlso PartID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer", QuestionNumType, winProps.QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer, RuleSections.NoSectionType, "Hardware", "Slab Prep for Door Closer/Panic Bar")) = "Prep to Recieve Door Closer and Panic Bar"
+            bDoPart = AssemblyID = 30 AndAlso PartID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer", RuleVariableTypes.Question, winProps.QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer, RuleSections.NoSectionType, "Hardware", "Slab Prep for Door Closer/Panic Bar")) = "Prep to Recieve Door Closer and Panic Bar"
             If bDoPart Then
                 If winProps.CFNotSet_AcI621Cf Then
                     winProps.CF_AcI621Cf = CustomCondition("AcI621Cf", New CustomBOMValueConditionParam(oAttributes))
@@ -314,7 +314,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             End If
         End If
         If Not bDoPart Then
-            bDoPart = AssemblyID = 31 AndAlso PartID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer", QuestionNumType, winProps.QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer, RuleSections.NoSectionType, "Hardware", "Slab Prep for Door Closer/Panic Bar")) = "Prep to Recieve Door Closer and Panic Bar"
+            bDoPart = AssemblyID = 31 AndAlso PartID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer", RuleVariableTypes.Question, winProps.QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer, RuleSections.NoSectionType, "Hardware", "Slab Prep for Door Closer/Panic Bar")) = "Prep to Recieve Door Closer and Panic Bar"
             If bDoPart Then
                 If winProps.CFNotSet_AcI621Cf Then
                     winProps.CF_AcI621Cf = CustomCondition("AcI621Cf", New CustomBOMValueConditionParam(oAttributes))
@@ -331,7 +331,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             End If
         End If
         If Not bDoPart Then
-            bDoPart = AssemblyID = 32 AndAlso PartID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer", QuestionNumType, winProps.QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer, RuleSections.NoSectionType, "Hardware", "Slab Prep for Door Closer/Panic Bar")) = "Prep to Recieve Door Closer and Panic Bar"
+            bDoPart = AssemblyID = 32 AndAlso PartID = 79 AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer", RuleVariableTypes.Question, winProps.QV8_Hardware_SlabPrepforDoorCloserPanicBarAnswer, RuleSections.NoSectionType, "Hardware", "Slab Prep for Door Closer/Panic Bar")) = "Prep to Recieve Door Closer and Panic Bar"
             If bDoPart Then
                 If winProps.CFNotSet_AcI621Cf Then
                     winProps.CF_AcI621Cf = CustomCondition("AcI621Cf", New CustomBOMValueConditionParam(oAttributes))
@@ -362,7 +362,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         oRule.SetMainProperties(60574, 0, 0, 0, 417, 0)
         ' The fire rating is checked for every assembly and part. No assembly or custom condition
         ' limits it.
-        bDoPart = CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_FireRatedDoorAnswer", QuestionNumType, winProps.QV2_UnitType_FireRatedDoorAnswer, RuleSections.NoSectionType, "Unit Type", "Fire Rated Door")) = "Yes"
+        bDoPart = CSRuleVariableValue(oRule, New RuleVariable("QV2_UnitType_FireRatedDoorAnswer", RuleVariableTypes.Question, winProps.QV2_UnitType_FireRatedDoorAnswer, RuleSections.NoSectionType, "Unit Type", "Fire Rated Door")) = "Yes"
         If bDoPart Then
             sTempValue = _
                 "- FIRE RATED"
@@ -382,7 +382,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         If Not bDoPart Then
             ' Siteline products ignore panel height. Only the hinges-on-sidelite answer decides
             ' for them.
-            bDoPart = winProps.iPType = ProductTypes.Siteline AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV10_Hardware_HingesonSideliteAnswer", QuestionNumType, winProps.QV10_Hardware_HingesonSideliteAnswer, RuleSections.NoSectionType, "Hardware", "Hinges on Sidelite")) = "Hinges on Sidelite"
+            bDoPart = winProps.iPType = ProductTypes.Siteline AndAlso CSRuleVariableValue(oRule, New RuleVariable("QV10_Hardware_HingesonSideliteAnswer", RuleVariableTypes.Question, winProps.QV10_Hardware_HingesonSideliteAnswer, RuleSections.NoSectionType, "Hardware", "Hinges on Sidelite")) = "Hinges on Sidelite"
         End If
         If bDoPart Then
             sTempValue = _

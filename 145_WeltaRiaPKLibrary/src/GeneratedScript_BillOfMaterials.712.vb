@@ -21,6 +21,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         Public CFNotSet_IsClientP6682 As Boolean = True : Public CF_IsClientP6682 As Boolean
         Public CFNotSet_isClientA3293 As Boolean = True : Public CF_isClientA3293 As Boolean
         Public CFNotSet_IsGroupClientLOWES As Boolean = True : Public CF_IsGroupClientLOWES As Boolean
+        Public CFNotSet_IsGroupClientPELVEVEX As Boolean = True : Public CF_IsGroupClientPELVEVEX As Boolean
         Public Group1_UnitType As QuestionGroup
         Public Q2_UnitType_UnitType As Question : Public QV2_UnitType_UnitTypeAnswer As String
         Public Q3_UnitType_SchedulingPriority As Question : Public QV3_UnitType_SchedulingPriorityAnswer As String
@@ -78,6 +79,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
         Public CFNotSet_IsClientP6682 As Boolean = True : Public CF_IsClientP6682 As Boolean
         Public CFNotSet_isClientA3293 As Boolean = True : Public CF_isClientA3293 As Boolean
         Public CFNotSet_IsGroupClientLOWES As Boolean = True : Public CF_IsGroupClientLOWES As Boolean
+        Public CFNotSet_IsGroupClientPELVEVEX As Boolean = True : Public CF_IsGroupClientPELVEVEX As Boolean
         Public Group1_UnitType As QuestionGroup
         Public Q2_UnitType_UnitType As Question : Public QV2_UnitType_UnitTypeAnswer As String
         Public Q3_UnitType_SchedulingPriority As Question : Public QV3_UnitType_SchedulingPriorityAnswer As String

@@ -80,7 +80,7 @@ namespace WeltaRia.UI
         /// Handlers are attached here and only detached in CleanUp, so every instance built this
         /// way must have CleanUp called on it.
         /// </summary>
-        public CtrlChooseMullingSite(AWindowGroup WG, ParadigmPlusAppConfig AppConfig, bool FromUXConfigurator, string captionText, bool showBackButton)
+        public CtrlChooseMullingSite(AWindowGroup WG, ParadigmPlusAppConfig AppConfig, bool FromUXConfigurator, string captionText, bool showBackButton = true)
             : this()
         {
             renderControl.BeforeSelectedOrUnselectedImage += new WC.RenderControl.BeforeSelectedOrUnselectedImageHandler(renderControl_BeforeSelectedOrUnselectedImage);

@@ -404,7 +404,7 @@ namespace WeltaRia.UI
         /// when a single unit is selected, or when the set isn't fully selected. In copy-and-mull,
         /// a one-window set counts as a window. Otherwise sets windowSet.
         /// </summary>
-        public bool FindSelectedWindowOrWindowSet(ref AWindowset windowSet, ref AWindow window)
+        public bool FindSelectedWindowOrWindowSet(out AWindowset windowSet, out AWindow window)
         {
             windowSet = null;
             window = null;

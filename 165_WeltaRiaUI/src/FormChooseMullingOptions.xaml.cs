@@ -320,7 +320,7 @@ namespace WeltaRia.UI
                                           new Typeface(new FontFamily("Segoe UI"), FontStyles.Italic, FontWeights.Normal, FontStretches.Normal),
                                           32,
                                           Brushes.Gray),
-                        new Point(0, 635/2));
+                        new System.Windows.Point(0, 635/2));
 
                 }
                 var imageSource = new DrawingImage(visual.Drawing);

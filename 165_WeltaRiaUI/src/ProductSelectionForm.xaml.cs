@@ -181,7 +181,7 @@ namespace WeltaRia.UI
 			IntPtr ParentWindowHandle)
         {
 			InitializeComponent();
-			this.oIDA = oWG.DataAccess;
+			this.oIDA = (IAppDataAccess)oWG.DataAccess;
 			m_dctDataAccess = new MultiBrandDataAccess(this.oIDA);
 			m_bGatherWSIDOnly = ForWindowSetIDOnly;            
 			// In debug mode the custom button is always offered, unless the app config hides it.
@@ -199,7 +199,7 @@ namespace WeltaRia.UI
 			IntPtr ParentWindowHandle)
 		{
 			InitializeComponent();
-			this.oIDA = oWG.DataAccess;
+			this.oIDA = (IAppDataAccess)oWG.DataAccess;
 			m_dctDataAccess = new MultiBrandDataAccess(this.oIDA);
 			this.oLowerWS = oLowerWS;
 			SharedConstructorLogic(AddFormContext.Stacking, AppPrefs, false, oConfigApp, oWG, false, true, -1, false, false, NumericDisplayParameters, oIDA.GetTokenNodeName(TokenID), oLowerWS.TokenID, false, FormIcon, ParentWindowHandle);
@@ -218,7 +218,7 @@ namespace WeltaRia.UI
 			InitializeComponent();
 			m_AddingSideBySide = true;
 			m_lSites = SelectedSites;
-			this.oIDA = oWG.DataAccess;
+			this.oIDA = (IAppDataAccess)oWG.DataAccess;
 			m_dctDataAccess = new MultiBrandDataAccess(this.oIDA);
 
 			// The token is taken from the first windowset with a positive TokenID. It stays 0 if
@@ -253,7 +253,7 @@ namespace WeltaRia.UI
 			IntPtr ParentWindowHandle)
 		{
 			InitializeComponent();
-			this.oIDA = oWG.DataAccess;
+			this.oIDA = (IAppDataAccess)oWG.DataAccess;
 			m_dctDataAccess = new MultiBrandDataAccess(this.oIDA);
 			this.oLowerWS = oLowerWS;
 			// Here an index of 0 means the bottom unit, so it is not treated as stacking.
@@ -299,7 +299,7 @@ namespace WeltaRia.UI
 					}
 					else
 					{
-						oSl = oWS.DataAccess.GetAllWindowSetStandards(oWS.WSID, oWS.HiddenWindowsetStandardGroups);
+						oSl = (StandardList)oWS.DataAccess.GetAllWindowSetStandards(oWS.WSID, oWS.HiddenWindowsetStandardGroups);
 						fAddingStaticStandard = fAddingStandard;
 						fAddimgSideBySide = true;
 					}
@@ -616,7 +616,7 @@ namespace WeltaRia.UI
 			int WSID;
 			switch (ChosenImage.Type)
 			{
-				case ProductTreeImageType.Windowset:
+				case ProductTreeImageType.WindowSet:
 					TreeID = m_iSelectedTreeID;
 					WSID = ((WindowSetImages)ChosenImage).WindowSetID;
 					break;
@@ -862,6 +862,12 @@ namespace WeltaRia.UI
 			ProductTreeAndImageControl.SetTreeWidth(400);
 			ProductTreeAndImageControl.Initialize(AppConfig, !m_bGatherWSIDOnly && !fAddingStackable && AppConfig.SelectNumberWideFromProductTreeImages);
 			ProductTreeAndImageControl.ConfigAppObject = m_oConfigApp;
+			ProductTreeAndImageControl.HandleSelectedItem += productTreeAndImagesControl1_HandleSelectedItem;
+			ProductTreeAndImageControl.WindowsetChosen += productTreeAndImagesControl1_WindowsetChosen;
+			ProductTreeAndImageControl.TreeNodeChosen += productTreeAndImagesControl1_TreeNodeChosen;
+			ProductTreeAndImageControl.QuickCodeChosen += productTreeAndImagesControl1_QuickCodeChosen;
+			ProductTreeAndImageControl.NavigateToSpecifiedNode += productTreeAndImagesControl1_NavigateToSpecifiedNode;
+			ProductTreeAndImageControl.GetWindowsetForImageNumberWideDisplay += productTreeAndImagesControl1_GetWindowsetForImageNumberWideDisplay;
 
 			//side by side doesn't see the standard quick codes because it allows a user to add
 			//all the standards at once..this would make it unusual that they could create
@@ -1144,7 +1150,7 @@ namespace WeltaRia.UI
 			WForm.Cursor.Current = WForm.Cursors.WaitCursor;
 			bool bAddedToWG;
 			// The quick code may replace oWG. The form always uses the group it returns.
-			PerformQuickCodeResult ret = m_oAddFormBusinessLogic.PerformQuickCode(c, out oWG, out bAddedToWG);
+			PerformQuickCodeResult ret = m_oAddFormBusinessLogic.PerformQuickCode(c, ref oWG, out bAddedToWG);
             if (bAddedToWG)
             {
                 m_bNewWGCreated = bAddedToWG;

@@ -14,7 +14,9 @@ namespace WeltaRia
         // Named by 091 (the XML EDI import) (appended).
         LocalConfigurationPackage = 9,
         // Named by 107 (NonConfiguredParts).
-        LocalData = Local, RemoteData = Remote, TestMode = 10
+        LocalData = Local, RemoteData = Remote, TestMode = 10,
+        // Named by the parts configurator (099): its catalogue in a local database file, on SQL Server, or in the extended repository.
+        LocalDBFile = Local, SQLServer = Remote, ExtendedRepository = 11
  }
 
     /// <summary>
@@ -30,6 +32,14 @@ namespace WeltaRia
         // Named by the line configurators (021, 138).
         Success = Normal, NoError = Normal,
         // Named by 107.
-        ok = Normal
+        ok = Normal,
+        // Named by the parts configurator (099): a configurable part was chosen (its unit configuration is edited next), and the line's part is gone.
+        EditStockUnitConfig = 11,
+        EditPackageUnitConfig = 12,
+        UnknownPartMismatch = 13,
+        UserCancelled = Cancel,
+        // Named by the configurator's screens (132).
+        FinishAndConfigure = 14,
+        FinishedConfigurator = 15
 }
 }

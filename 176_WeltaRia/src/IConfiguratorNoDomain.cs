@@ -375,7 +375,9 @@ namespace WeltaRia
     /// </summary>
     public enum LocalDataAccessTypes { Access = 0, CodeBase = 1, SQLite = 2,
         // Named by the line configurators (021: its default; 138: SQL CE; 107).
-        eDALDefault = Access, SqlCe = 3, Data = 4 }
+        eDALDefault = Access, SqlCe = 3, Data = 4,
+        // Named by the parts configurator (099): none set yet.
+        None = 5 }
 
     /// <summary>
     /// Setters that pass live quote, application and programming-point objects.

@@ -14,6 +14,15 @@ namespace WeltaRia
         Preferences,
         Promotions,
         CustomTab1,
-        CustomTab2
+        CustomTab2,
+        // Named by the configurator's screens (132).
+        Custom1Tab = CustomTab1,
+        Custom2Tab = CustomTab2,
+        CustomerPricingTab = CustomerPricing,
+        DescriptionTab = Description,
+        PerformanceTab = Performance,
+        PreferencesTab = Preferences,
+        PricingTab = Pricing,
+        PromotionsTab = Promotions
     }
 }

@@ -6,6 +6,8 @@ namespace WeltaRia
     public enum InfolinkIconDrawLocation
     {
         BottomRight,
-        Side
+        Side,
+        // Named by the configurator's screens (132).
+        OnImage = 2
     }
 }

@@ -14,6 +14,10 @@ namespace WeltaRia
         DoNothing,
         // Members the business logic names (appended).
         AsyncDataCrunch = 7,
-        SyncDataCruch = 8
+        SyncDataCruch = 8,
+        // Named by the configurator's screens (132).
+        AutoAdvance = 9,
+        Highlight = 10,
+        None = 11
     }
 }

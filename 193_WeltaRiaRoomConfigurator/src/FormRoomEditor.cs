@@ -11,6 +11,7 @@ using WeltaRia.ProgrammingPoints;
 using WeltaRia.DEC;
 using WeltaRia.UI;
 using WeltaRia.BusinessLogic;
+using TreeNodeInTree = WeltaRia.BusinessLogic.TreeNodeInTree;
 using ZALDETIA.User;
 using WeltaRia.DECGraphic;
 using ZALDETIA.CommonLibrary.PerformanceData;
@@ -532,7 +533,7 @@ namespace WeltaRia.RoomConfigurator
 			int i = 0;
 			foreach (AWindowGroup oWG in m_oARoom.Walls)
 			{
-				if (BusinessLogicDEC.CheckForHardStop(oWG, true, ref bDimensionHardStop))
+				if (BusinessLogicDEC.CheckForHardStop(oWG, true, out bDimensionHardStop))
 				{
 					// bDimensionHardStop picks between the dimension message and the general
 					// hard-stop message for the named wall.
@@ -804,7 +805,7 @@ namespace WeltaRia.RoomConfigurator
 
 		private void btnImportExport_Click(object sender, EventArgs e)
 		{
-			contextImportExport.Show(btnImportExport, new Point(0, 0));
+			contextImportExport.Show(btnImportExport, new System.Drawing.Point(0, 0));
 		}
 
 		private void importFromFileToolStripMenuItem_Click(object sender, EventArgs e)

@@ -37,7 +37,12 @@ namespace WeltaRia
             ClassicTree,
             Graphical,
             CombinedProductSelectionAndDEC,
-            StepConfigurator
+            StepConfigurator,
+            // Named by the configurator's screens (132).
+            AllCombined = 6,
+            Combined = CombinedProductSelectionAndDEC,
+            DpiSensitive = 7,
+            ListInExpanders = 8
         }
         /// <summary>
         /// Saved as its integer value, like DECFormLayouts, so member order is part of the file
@@ -52,7 +57,9 @@ namespace WeltaRia
             // Named by the older DEC controls (243).
             AcceptAndClose = AcceptClose,
             AcceptAndNew = AcceptNew,
-            AcceptAndCopy = AcceptCopy
+            AcceptAndCopy = AcceptCopy,
+            // Named by the configurator's screens (132).
+            AutoNone = 4
         }
 
         Size m_szDEC, m_szWrap;

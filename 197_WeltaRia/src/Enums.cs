@@ -96,7 +96,11 @@ namespace WeltaRia
         RULE = 119,
         // Named by the room configurator (193).
         Seller = 120,
-        AccessAnswer = 121
+        AccessAnswer = 121,
+        // Named by the configurator's screens (132).
+        ClearAnswersCommand = 122,
+        QuoteCalculationEngine = 123,
+        UNET = 124
     }
 
     public enum AssemblyTypes
@@ -296,7 +300,9 @@ namespace WeltaRia
         // 165's side-by-side form names the sides a set is added on (appended).
         Left = 4, Right,
         // Named by the room configurator (193): no side chosen yet.
-        Unselected = None
+        Unselected = None,
+        // The room editor's name for the same (its product tree reset).
+        Current = None
     }
     
     public enum DaylightOpeningOffsetType
@@ -332,6 +338,8 @@ namespace WeltaRia
     {
         Drawing,
         Photo,
+        // Named by the configurator's drawing (132).
+        Primary,
     }
     
     public enum EntryDoorCallSizeFilterLevel
@@ -691,7 +699,9 @@ namespace WeltaRia
         // Members the business logic names (appended).
         FramedWidth = 4,
         NumberWideSide = 5,
-        WindowWidthDecimal = 6
+        WindowWidthDecimal = 6,
+        // Named by the configurator's screens (132).
+        UnitWideNumberOf = 7
     }
 
     public enum LimitationUserTypes
@@ -898,7 +908,11 @@ namespace WeltaRia
         RowCountMeasurement = 272,
         // The room's wall grid names them so too.
         Columns = PanelCountMeasurement,
-        Rows = RowCountMeasurement
+        Rows = RowCountMeasurement,
+        // Named by the configurator's screens (132).
+        Call1 = 273,
+        Call2 = 274,
+        StandardSizes = 275
     }
 
     public enum MirrorMullTypes
@@ -1060,7 +1074,18 @@ namespace WeltaRia
         AutoCalculate = 49,
         GroupSpecifies = 50,
         NewStyle = 51,
-        NoMullsByRoom = 52
+        NoMullsByRoom = 52,
+        // 165's names: the custom mulling grid's manual mulling from the database, and mulling by the sites picked side by side.
+        DatabaseDrivenManualMulling = CustomMullingGrid,
+        EmailMulling = AddSideBySide,
+        // Named by the configurator's screens (132).
+        LHRHMulling = 53,
+        MullTemporaryMain = 54,
+        MulledWithCoreChangeWorkflow = 55,
+        MullingWorkflow_CopyMull = 56,
+        MullingWorkflow_MullMull = 57,
+        MullingWorkflow_Normal = 58,
+        SideBySideStacking = 59
     }
 
     public enum NomenclatureRoles
@@ -1081,7 +1106,15 @@ namespace WeltaRia
         ExclusivePrimary = 22,
         Primary = 23,
         // Named by the configurator's screens (132).
-        ExactMatch = 24
+        ExactMatch = 24,
+        // Named by the configurator's screens (132).
+        AssessmentWindow = 25,
+        AttributeQuestionInputs = 26,
+        FindAny = 27,
+        LoadedFrom = 28,
+        NomenclatureWindow = 29,
+        ProductMatchSearch = 30,
+        SearchOrAccessories = 31
     }
         
     public enum PKConversionErrorLevels
@@ -1110,7 +1143,10 @@ namespace WeltaRia
         QuestionAdded,
         // Members the business logic names (appended).
         AnswerMissing = 11,
-        QuestionMissing = 12
+        QuestionMissing = 12,
+        // Named by the configurator's screens (132).
+        OverlappingPKs = 13,
+        UnusablePKs = 14
     }
 
     public enum PKDataMethods
@@ -3007,7 +3043,9 @@ namespace WeltaRia
         WindowStandard = 6,
         ProductTreeSelect = 7,
         // Named by 073 (the unit tests' part quick codes) (appended).
-        Parts = 8
+        Parts = 8,
+        // Named by the configurator's screens (132).
+        ViewCode = 9
     }
 
     public enum RatingComparisonType
@@ -3117,11 +3155,19 @@ namespace WeltaRia
         Match = 7,
         // 165's name for matching the lower unit (its stacking rules preselect Match for it).
         Inline = MatchLowerUnit,
+        // 165's product selection form's names for the two mull-up flows: the new unit one wide, or as wide as the lower unit.
+        LeftToRight = One_Wide,
+        RightToLeft = Match,
         // Members the PK libraries name (appended).
         Auto = 22,
         Lower = 23,
         Spandrel = 24,
         TrimMulls = 25,
+        // Named by the configurator's screens (132).
+        MullX2Wide = 26,
+        Stack = 27,
+        TopSash = 28,
+        TraditionalStacking = 29
     }
     
     public enum StandardSizeRecommendationAwardTypes
@@ -3363,7 +3409,9 @@ namespace WeltaRia
         Unit = 7,
         UnitLevel = 8,
         // Named by the configurator's screens (132).
-        Nomenclature = 9
+        Nomenclature = 9,
+        // Named by the configurator's screens (132).
+        MirrorMullAssessment = 10
     }
 
     /// <summary>

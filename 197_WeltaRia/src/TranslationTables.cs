@@ -130,6 +130,8 @@ namespace WeltaRia
         // Members the PK libraries name (appended).
         HierarchyNodes = 313,
         STTRN = 314,
+        // Named by the configurator's drawing (132).
+        Details = 315,
     } 
     #endregion
 }

@@ -32,7 +32,9 @@ namespace WeltaRia
         ConfiguratorForAdd = 6,
         ConfiguratorForEditNewLine = 7,
         SpecialOrder = 8,
-        TouchQuote = 9
+        TouchQuote = 9,
+        // Named by the configurator's screens (132).
+        DEC = 10
     }
     #endregion
 }

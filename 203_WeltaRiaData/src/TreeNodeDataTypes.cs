@@ -19,6 +19,8 @@ namespace WeltaRia.Data
 	    // Members the business logic names (appended).
 	    Closed = 4,
 	    // 165's name for a tree node that is not a brand's.
-	    Normal = Tree
+	    Normal = Tree,
+	    // 165's name for a brand's node: a folder of the brand's product lines, with the brand's image and no windowsets.
+	    Folder = Brand
 	}
 }

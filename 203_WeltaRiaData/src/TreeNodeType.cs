@@ -66,7 +66,15 @@ namespace WeltaRia.Data
 	    Solution = 35,
 	    VirtualRoot = 36,
 	// Named by the configurator's screens (132).
-	FilterMyFavorite = 37
+	FilterMyFavorite = 37,
+	    // Named by the configurator's image overlay searchers (132).
+	    Dimension = 38,
+	    Series = SeriesFamily,
+	    // Named by the configurator's screens (132).
+	    BranchQuestion = 39,
+	    FinalSelection = 40,
+	    ModelBrand = 41,
+	    Window = Windowset
 	}
 
 }

@@ -202,4 +202,5 @@ Public Enum RuleVariableTypes
     [Name]
     [NumericMenuRuleVariableType]
     [RCV_String]
+    [AnswerVariable]
 End Enum

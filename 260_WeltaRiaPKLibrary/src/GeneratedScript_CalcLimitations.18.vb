@@ -330,6 +330,34 @@ Partial Public Class GeneratedScript_CalcLimitations
 		End If
 	End Sub
 
+	''' <summary>
+	''' The InternalOnly = Yes branch of R89801: the alternatives of R89803 (a custom jamb under the
+	''' minimum or the standard 4 5/8" jamb, on the Black, White or Commercial Brown exterior aluminum
+	''' colors) with the 6 1/4" minimum (6.25) of its messages, 89805 (English) and 89806 (French).
+	''' </summary>
+	<JitInPKCaching()> _
+	Private Sub ApplyRuleBasedLimitations_R89804(ByVal SourceCommon As MIREVELCommon, ByVal gaProps As GrilleAppInfo_LIM, ByVal wrapProps As WrapInfo_LIM, ByVal winProps As WindowInfo_LIM, ByVal wsProps As WindowSetInfo_LIM, ByVal wgProps As WindowGroupInfo_LIM)
+		Dim bColor As Boolean = (winProps.QV91_BaseColor_ExteriorAluminumBaseColorAnswer = "Black (K-90421)" OrElse winProps.QV91_BaseColor_ExteriorAluminumBaseColorAnswer = "White (K-1285)" OrElse winProps.QV91_BaseColor_ExteriorAluminumBaseColorAnswer = "Commercial Brown (K-7390)") AndAlso IsVisible(winProps.Q91_BaseColor_ExteriorAluminumBaseColor)
+		Dim bRuleApplies As Boolean = bColor AndAlso ((winProps.QV57_Frame_CustomJambOverallWidthFloatValue < 6.25 AndAlso IsVisible(winProps.Q57_Frame_CustomJambOverallWidthFreeNumeric)) OrElse (winProps.QV28_Frame_JambWidthAnswer = "4 5/8"" (Standard Jamb Width - No Extension)" AndAlso IsVisible(winProps.Q28_Frame_JambWidth)))
+		If Not bRuleApplies Then Exit Sub
+		If winProps.CFNotSet_IsEnglish Then
+			winProps.CF_IsEnglish = CustomCondition("IsEnglish", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow)) : winProps.CFNotSet_IsEnglish = False
+		End If
+		If winProps.CF_IsEnglish Then
+			Dim LRC_englishPJM As Limitations = Me.CreateLimitation(GetRuleMessage_89805, LimitationLevels.Catastrophic, LimitationTypes.Error, winProps.Q19_Frame_CustomJambOverallWidth, False)
+			LRC_englishPJM.SetSourceWindowQuestions(winProps.Q19_Frame_CustomJambOverallWidth, winProps.Q91_BaseColor_ExteriorAluminumBaseColor, winProps.Q28_Frame_JambWidth)
+			If Not SourceCommon.LimitationErrors.Contains(LRC_englishPJM) Then SourceCommon.LimitationErrors.Add(LRC_englishPJM)
+		End If
+		If winProps.CFNotSet_IsFrench Then
+			winProps.CF_IsFrench = CustomCondition("IsFrench", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow)) : winProps.CFNotSet_IsFrench = False
+		End If
+		If winProps.CF_IsFrench Then
+			Dim LRC_frenchPJM As Limitations = Me.CreateLimitation(GetRuleMessage_89806, LimitationLevels.Catastrophic, LimitationTypes.Error, winProps.Q19_Frame_CustomJambOverallWidth, False)
+			LRC_frenchPJM.SetSourceWindowQuestions(winProps.Q19_Frame_CustomJambOverallWidth, winProps.Q91_BaseColor_ExteriorAluminumBaseColor, winProps.Q28_Frame_JambWidth)
+			If Not SourceCommon.LimitationErrors.Contains(LRC_frenchPJM) Then SourceCommon.LimitationErrors.Add(LRC_frenchPJM)
+		End If
+	End Sub
+
 #End Region 'Window Level - Rule Based Limitations
 	'-----------------------------------------------------------------------------
 End Class

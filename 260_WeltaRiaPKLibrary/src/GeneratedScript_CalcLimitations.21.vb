@@ -15,8 +15,8 @@ Partial Public Class GeneratedScript_CalcLimitations
         ''' <summary>
         ''' Per-unit cache read by the limitation checks. Each Qn field holds a question looked up
         ''' by name, and its QVn partner holds the answer read from it. Every field starts as
-        ''' Nothing, zero or False, and keeps that value when oWindow is Nothing, because both Init
-        ''' methods return early.
+        ''' Nothing, zero or False (the sticky flags' CFNotSet True, the glass list empty), and keeps
+        ''' that value when oWindow is Nothing, because both Init methods return early.
         ''' </summary>
         Public oWindow As AWindow
         Public iSeriesID As Integer
@@ -33,36 +33,36 @@ Partial Public Class GeneratedScript_CalcLimitations
         ''' has a grille pattern.
         ''' </summary>
         Public iGPI As Integer
-        Public oGlassList As GlassList
+        Public oGlassList As New GlassList
 
         'Sticky flags
-        Public CFNotSet_IsEnglish As Boolean
+        Public CFNotSet_IsEnglish As Boolean = True
         Public CF_IsEnglish As Boolean
-        Public CFNotSet_IsFrench As Boolean
+        Public CFNotSet_IsFrench As Boolean = True
         Public CF_IsFrench As Boolean
-        Public CFNotSet_IsSteelSlabVisible As Boolean
+        Public CFNotSet_IsSteelSlabVisible As Boolean = True
         Public CF_IsSteelSlabVisible As Boolean
-        Public CFNotSet_ValidateCommodityOptions As Boolean
+        Public CFNotSet_ValidateCommodityOptions As Boolean = True
         Public CF_ValidateCommodityOptions As Boolean
-        Public CFNotSet_ValidateBoxToBoxOptions As Boolean
+        Public CFNotSet_ValidateBoxToBoxOptions As Boolean = True
         Public CF_ValidateBoxToBoxOptions As Boolean
-        Public CFNotSet_ValidateCommercialSillVSJamb As Boolean
+        Public CFNotSet_ValidateCommercialSillVSJamb As Boolean = True
         Public CF_ValidateCommercialSillVSJamb As Boolean
-        Public CFNotSet_IsJambDepthLessThanSillDepth As Boolean
+        Public CFNotSet_IsJambDepthLessThanSillDepth As Boolean = True
         Public CF_IsJambDepthLessThanSillDepth As Boolean
-        Public CFNotSet_HasAnyMulledDSSidelites As Boolean
+        Public CFNotSet_HasAnyMulledDSSidelites As Boolean = True
         Public CF_HasAnyMulledDSSidelites As Boolean
-        Public CFNotSet_HasWeldedPVCUnits As Boolean
+        Public CFNotSet_HasWeldedPVCUnits As Boolean = True
         Public CF_HasWeldedPVCUnits As Boolean
-        Public CFNotSet_ISUSACUSTOMER As Boolean
+        Public CFNotSet_ISUSACUSTOMER As Boolean = True
         Public CF_ISUSACUSTOMER As Boolean
-        Public CFNotSet_ValidatePartSearchResults As Boolean
+        Public CFNotSet_ValidatePartSearchResults As Boolean = True
         Public CF_ValidatePartSearchResults As Boolean
-        Public CFNotSet_IsToplitePresent As Boolean
+        Public CFNotSet_IsToplitePresent As Boolean = True
         Public CF_IsToplitePresent As Boolean
-        Public CFNotSet_IsThisASeries1 As Boolean
+        Public CFNotSet_IsThisASeries1 As Boolean = True
         Public CF_IsThisASeries1 As Boolean
-        Public CFNotSet_AnyPaintSetToColorMatch As Boolean
+        Public CFNotSet_AnyPaintSetToColorMatch As Boolean = True
         Public CF_AnyPaintSetToColorMatch As Boolean
 
         'Question Groups

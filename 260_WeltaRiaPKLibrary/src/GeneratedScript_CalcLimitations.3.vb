@@ -580,4 +580,65 @@ Partial Public Class GeneratedScript_CalcLimitations
 
     End Sub
 
+    ''' <summary>
+    ''' A direct set (iPType 1) with glass: no lite may be wider than 130", messages 73758 (English)
+    ''' and 73759 (French). The widths are the window's own lites (oGlassList).
+    ''' </summary>
+    <JitInPKCaching()>
+    Private Sub ApplyRuleBasedLimitations_R66716(ByVal SourceCommon As MIREVELCommon, ByVal gaProps As GrilleAppInfo_LIM, ByVal wrapProps As WrapInfo_LIM, ByVal winProps As WindowInfo_LIM, ByVal wsProps As WindowSetInfo_LIM, ByVal wgProps As WindowGroupInfo_LIM)
+        Dim bRuleApplies As Boolean = False
+        For Each oLite As Glass In winProps.oGlassList
+            If oLite.Width > 130 Then bRuleApplies = True
+        Next
+        If bRuleApplies Then
+            AddLanguageLimitations(SourceCommon, winProps, wrapProps, wsProps, wgProps, GetRuleMessage_73758, GetRuleMessage_73759, LimitationLevels.Error, winProps.D38_FrameWidthFree, winProps.Q10_DoorPanel_DoorGlassFamily)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' A Custom division on pattern 5: how the spacing is measured, 73873 (English) and 73875 (French).
+    ''' </summary>
+    <JitInPKCaching()>
+    Private Sub ApplyRuleBasedLimitations_R73874(ByVal SourceCommon As MIREVELCommon, ByVal gaProps As GrilleAppInfo_LIM, ByVal wrapProps As WrapInfo_LIM, ByVal winProps As WindowInfo_LIM, ByVal wsProps As WindowSetInfo_LIM, ByVal wgProps As WindowGroupInfo_LIM)
+        AddLanguageLimitations(SourceCommon, winProps, wrapProps, wsProps, wgProps, GetRuleMessage_73873, GetRuleMessage_73875, LimitationLevels.Information, winProps.Q111_GPQA_GrilleDivisionType, winProps.Q111_GPQA_GrilleDivisionType)
+    End Sub
+
+    ''' <summary>
+    ''' Pattern 5 with no divisions: 90250 (English) and 90251 (French).
+    ''' </summary>
+    <JitInPKCaching()>
+    Private Sub ApplyRuleBasedLimitations_R90249(ByVal SourceCommon As MIREVELCommon, ByVal gaProps As GrilleAppInfo_LIM, ByVal wrapProps As WrapInfo_LIM, ByVal winProps As WindowInfo_LIM, ByVal wsProps As WindowSetInfo_LIM, ByVal wgProps As WindowGroupInfo_LIM)
+        AddLanguageLimitations(SourceCommon, winProps, wrapProps, wsProps, wgProps, GetRuleMessage_90250, GetRuleMessage_90251, LimitationLevels.Information, winProps.Q111_GPQA_GrilleDivisionType, winProps.Q111_GPQA_GrilleDivisionType)
+    End Sub
+
+    ''' <summary>
+    ''' Grille application 7 (2" SDL) takes bars one way only: a pattern more than one lite wide and
+    ''' more than one lite high has crossing bars, 90593 (English) and 90595 (French).
+    ''' </summary>
+    <JitInPKCaching()>
+    Private Sub ApplyRuleBasedLimitations_R90594(ByVal SourceCommon As MIREVELCommon, ByVal gaProps As GrilleAppInfo_LIM, ByVal wrapProps As WrapInfo_LIM, ByVal winProps As WindowInfo_LIM, ByVal wsProps As WindowSetInfo_LIM, ByVal wgProps As WindowGroupInfo_LIM)
+        If winProps.QV112_GPQA_NumberWideFloatValue > 1 AndAlso IsVisible(winProps.Q112_GPQA_NumberWideFreeNumeric) AndAlso winProps.QV113_GPQA_NumberHighFloatValue > 1 AndAlso IsVisible(winProps.Q113_GPQA_NumberHighFreeNumeric) Then
+            AddLanguageLimitations(SourceCommon, winProps, wrapProps, wsProps, wgProps, GetRuleMessage_90593, GetRuleMessage_90595, LimitationLevels.Error, winProps.Q112_GPQA_NumberWideFreeNumeric, winProps.Q112_GPQA_NumberWideFreeNumeric, winProps.Q113_GPQA_NumberHighFreeNumeric)
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Adds the English message when IsEnglish holds and the French one when IsFrench holds, each
+    ''' once, through the custom conditions stored on the window.
+    ''' </summary>
+    Private Sub AddLanguageLimitations(ByVal SourceCommon As MIREVELCommon, ByVal winProps As WindowInfo_LIM, ByVal wrapProps As WrapInfo_LIM, ByVal wsProps As WindowSetInfo_LIM, ByVal wgProps As WindowGroupInfo_LIM, ByVal EnglishMessage As String, ByVal FrenchMessage As String, ByVal Level As LimitationLevels, ByVal Source As Object, ByVal ParamArray SourceQuestions() As Question)
+        If winProps.CFNotSet_IsEnglish Then
+            winProps.CF_IsEnglish = CustomCondition("IsEnglish", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow)) : winProps.CFNotSet_IsEnglish = False
+        End If
+        If winProps.CFNotSet_IsFrench Then
+            winProps.CF_IsFrench = CustomCondition("IsFrench", New CustomWindowLimitationConditionParam(wgProps.windowGroup, wrapProps.oWrap, wsProps.windowSet, winProps.oWindow)) : winProps.CFNotSet_IsFrench = False
+        End If
+        For Each message As String In {If(winProps.CF_IsEnglish, EnglishMessage, Nothing), If(winProps.CF_IsFrench, FrenchMessage, Nothing)}
+            If message Is Nothing Then Continue For
+            Dim myLimitation As Limitations = CreateLimitation(message, Level, WeltaRia.LimitationTypes.CalcLimitation, Source)
+            myLimitation.SetSourceWindowQuestions(SourceQuestions)
+            If Not SourceCommon.LimitationErrors.Contains(myLimitation) Then SourceCommon.LimitationErrors.Add(myLimitation)
+        Next
+    End Sub
+
 End Class

@@ -10,7 +10,9 @@ namespace ZALDETIA.CommonLibrary.Brands
         Active = 1,
         Inactive = 2,
         Deleted = 3,
-        InactiveInApplicationActiveInUpgrader = 4
+        InactiveInApplicationActiveInUpgrader = 4,
+        // Named by the parts configurator (099): brands of any status.
+        All = Any
     }
 
     /// <summary>
@@ -68,6 +70,8 @@ namespace ZALDETIA.CommonLibrary.Brands
         Nonexistent = NotFound,
         // 059's ConfiguratorFilePaths names them: the brand's compact database (SQLite here, DeterminePPlusDBFile) and Access.
         SqlCEDatabase = SqlLite,
-        MSAccessDatabase = Access
+        MSAccessDatabase = Access,
+        // Named by the parts configurator (099): the brand database it opens as a .db3 file.
+        ACCDB = SqlLite
     }
 }

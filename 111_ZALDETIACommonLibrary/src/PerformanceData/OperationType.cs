@@ -152,5 +152,17 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
                 PreferenceSelected = 10176,
                 // appended for 078 MasterControlQoute (h078b)
                 InstallationCharge = 10177,
+                // Named by the configurator's drawing (132).
+                IsometricViewsPerUserSession = 10178,
+                // Named by the configurator's screens (132).
+                ApplyCompanyDefaults = 10179,
+                DeclineCompanyDefaults = 10180,
+                FeatureSearchValueEntered = 10181,
+                GuidedProductSelectionSearch = 10182,
+                GuidedProductSelectionUsed = 10183,
+                InfoLink = 10184,
+                NomenclatureSearch = 10185,
+                PartialProductMatchListResort = 10186,
+                ZeroProductMatchesFound = 10187
 	}
 }

@@ -134,6 +134,17 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 		GenerateDescription = 10195,
 		NoTimingEntry = 10196,
 		TabDescriptionGenerateDescriptions = 10197,
-		UnknownOrNA = 10198
+		UnknownOrNA = 10198,
+		// Named by 165 (the product selection form: from the configurator's launch to its first showing).
+		ConfiguratorStartupTime = 10199,
+		// Named by the configurator's screens (132).
+		CompleteProductSelection = 10200,
+		FirstLoadForEdit = 10201,
+		HandleFirstLoad = 10202,
+		InvalidOrUnspecified = 10203,
+		SelectProductSelectionAnswer = 10204,
+		// Named by the configurator's screens (132).
+		DECConfiguratorUsageTime = 10205,
+		SpecLSoftDECConfiguratorUsage = 10206
 	}
 }

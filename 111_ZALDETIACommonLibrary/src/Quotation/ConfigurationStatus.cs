@@ -12,6 +12,8 @@ namespace ZALDETIA.CommonLibrary
         // Named by the older DEC controls (243).
         Complete = CompletedNormally,
         // Named by the configurator's screens (132).
-        AccessoriesAccepted = 4
+        AccessoriesAccepted = 4,
+        // Named by the configurator's screens (132).
+        Completed = CompletedNormally
     }
 }

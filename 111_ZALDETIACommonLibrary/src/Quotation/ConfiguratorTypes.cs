@@ -220,6 +220,14 @@ namespace ZALDETIA.CommonLibrary
         DECGraphic = 625,
         eCenterpoint = 626,
         // Named by 104 (the load quantity dialog): lines of a configurator outside the suite, loaded by whole orders as Standard ones.
-        OutsideConfigurator = 627
+        OutsideConfigurator = 627,
+        // Named by 165 (the product selection form): the window and door configurator's own window, and the parts configurator its Parts switches to.
+        MAIN_WINDOW = WindowAndDoor,
+        ALT_CARTCONFIGURATOR = Part,
+        // Named by the configurator's screens (132).
+        CombinedConfigurator = 628,
+        DECConfigurator = 629,
+        Full = 630,
+        Local = 631
     }
 }

@@ -12,6 +12,17 @@ namespace ZALDETIA.CommonLibrary.Quotation
         QuestionSelections = 5,
         Unspecified = 6,
         // 059's warm start: the unit came from the window set's defaulting rules.
-        WindowRules = 7
+        WindowRules = 7,
+        // Named by the configurator's screens (132).
+        MyFavorite = 8,
+        ProductMatch = 9,
+        Undefined = 10,
+        // Named by the configurator's screens (132).
+        FeatureSearch = 11,
+        FeatureSearchCompleted = 12,
+        GuidedProductSelection = 13,
+        GuidedProductSelectionForThisUnit = 14,
+        Overview = 15,
+        UserMadeUnknown = 16
     }
 }

@@ -35,6 +35,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 225 (a manual line asks for a special order).
 		Requesting = 28,
 		// Named by the older DEC controls (243).
-		Denied = 29
+		Denied = 29,
+		// Named by the configurator's screens (132).
+		AlwaysOn = 30,
+		undefined = 31
 	}
 }

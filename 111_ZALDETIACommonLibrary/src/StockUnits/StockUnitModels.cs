@@ -27,7 +27,9 @@ namespace ZALDETIA.CommonLibrary.StockUnits
         SmallMergeWithFin = 15,
         SmallMergeWithoutFin = 16,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        Manual = 17, ProductModelOption
+        Manual = 17, ProductModelOption,
+        // Named by the parts configurator (099): a part line's hash code, from its unit configuration.
+        ProductKnowledge = 19
     }
 
     public enum StockUnitPriceModActions

@@ -400,6 +400,16 @@ namespace WeltaRia
         HardStop = 78,
         // 059's ConfiguratorEDI names the parts' own limitations, which an order's unit does not report.
         Part = 79,
+        // Named by the configurator's screens (132).
+        Advisory = 80,
+        Coded = 81,
+        NotifyOnly = 82,
+        UnitCompleteError = 83,
+        UnitCompleteWarning = 84,
+        UnitIsCompleteCheck = 85,
+        // Named by the room editor (193): the soft level, and a limitation the user overrode (both mark the wall).
+        SoftStop = SoftWarning,
+        Override = 86
     }
 
     public enum LimitationSources
@@ -411,7 +421,13 @@ namespace WeltaRia
         // Members the business logic names (appended).
         Configuration = 3,
         DrawingTooBig = 4,
-        System = 5
+        System = 5,
+        // Named by the configurator's screens (132).
+        Locked = 6,
+        Questions = 7,
+        Uncorrectable = 8,
+        // Named by the room editor (193): a wall's dimension.
+        WallDimension = Dimension
     }
 
     /// <summary>
@@ -474,6 +490,19 @@ namespace WeltaRia
         ltUserReviewRecommended = 69,
         // Members the brickmould PK library (008, 184) names (appended).
         Other = 70,
+        // Named by the configurator's screens (132).
+        Coded = 71,
+        Dimension = 72,
+        DimensionValue = 73,
+        GrilleType = 74,
+        LimitationDimension = 75,
+        LimitationQuestion = 76,
+        Misc = 77,
+        PreferredChoice = 78,
+        WindowGroup = 79,
+        WindowGroupQuestion = 80,
+        WindowSetLimitation = 81,
+        WorkAreaLimitation = 82
     }
 
     /// <summary>

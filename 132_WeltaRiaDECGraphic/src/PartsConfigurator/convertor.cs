@@ -17,7 +17,7 @@ using ZALDETIA.ApplicationObject;
 
 namespace WeltaRia.DecGraphic.PartsConfigurator
 {
-    public class Convertor
+    public partial class Convertor
     {
         #region Variables
 

@@ -106,13 +106,13 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Forms
 
             // The order here sets the grid order, and Load selects index 0, so this list must stay
             // non-empty.
-            this.ctlRuleTypeToVirtualFunction.AvailableRuleTypes.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Assembly Instruction Value", SimpleRuleTypes.WindowAssyInstValue));
+            this.ctlRuleTypeToVirtualFunction.AvailableRuleTypes.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Assembly Instruction Value", SimpleRuleTypes.WindowAssmInstrValue));
             this.ctlRuleTypeToVirtualFunction.AvailableRuleTypes.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Part Code", SimpleRuleTypes.WindowPartCode));
-            this.ctlRuleTypeToVirtualFunction.AvailableRuleTypes.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Part Instruction Value", SimpleRuleTypes.WindowPartInstValue));
+            this.ctlRuleTypeToVirtualFunction.AvailableRuleTypes.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Part Instruction Value", SimpleRuleTypes.WindowPartInstrValue));
             this.ctlRuleTypeToVirtualFunction.AvailableRuleTypes.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Part Value", SimpleRuleTypes.WindowPartValue));
-            this.ctlRuleTypeToVirtualFunction.AvailableRuleTypes.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Assembly Instruction Value", SimpleRuleTypes.WrappingAssyInstValue));
+            this.ctlRuleTypeToVirtualFunction.AvailableRuleTypes.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Assembly Instruction Value", SimpleRuleTypes.WrappingAssmInstrValue));
             this.ctlRuleTypeToVirtualFunction.AvailableRuleTypes.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Part Code", SimpleRuleTypes.WrappingPartCode));
-            this.ctlRuleTypeToVirtualFunction.AvailableRuleTypes.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Part Instruction Value", SimpleRuleTypes.WrappingPartInstValue));
+            this.ctlRuleTypeToVirtualFunction.AvailableRuleTypes.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Part Instruction Value", SimpleRuleTypes.WrappingPartInstrValue));
             this.ctlRuleTypeToVirtualFunction.AvailableRuleTypes.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Part Value", SimpleRuleTypes.WrappingPartValue));
 
             foreach (KeyValuePair<string, string> oPair in CoreRoutines.GetBOMVirtualFunctions())

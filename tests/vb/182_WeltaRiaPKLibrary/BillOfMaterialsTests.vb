@@ -58,6 +58,26 @@ Public Class BillOfMaterialsTests
     End Sub
 
     <Fact>
+    Public Sub InstructionFilter_DropsInstruction717OfAssembly13_UnlessTheInteriorIsPvcCapped()
+        ' the generated instruction filter (145) as GenerateBOM asks it for each assembly instruction
+        Dim bom As Object = LoadBillOfMaterials()
+        Dim withInterior = Function(material As String)
+                               Dim w = NewWindow(60)
+                               Dim frame As New QuestionGroup("Frame") With {.BackendName = "Frame"}
+                               Dim interior As New Question() With {.BackendName = "Interior Frame Material", .Visible = True}
+                               interior.Answers.Add(New Answer() With {.BackendName = material})
+                               interior.CurrentAnswer = interior.Answers(0)
+                               frame.Questions.Add(interior)
+                               w.QuestionGroups.Add(frame)
+                               Return w
+                           End Function
+        Assert.False(CBool(bom.CSAssemblyInstructionFiltering(withInterior("Wood"), 13, 717)))
+        Assert.True(CBool(bom.CSAssemblyInstructionFiltering(withInterior("PVC Capped Inside"), 13, 717)))
+        ' an instruction no rule names stays
+        Assert.True(CBool(bom.CSAssemblyInstructionFiltering(withInterior("Wood"), 13, 1)))
+    End Sub
+
+    <Fact>
     Public Sub GenerateBOM_BuildsTheTemplatesAssemblyAndPart_ForTheWindow()
         ' the configurator hands the PK class its library and the PK data, as the library does for its PK classes
         Dim data = New BomDataAccess().Access

@@ -79,7 +79,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
                                                       bool doPriceDiffs,
                                                       List<Guid> selectedImageIDs,
                                                       List<QuestionSectionInformation> questionSections,
-                                                      Window parentWindow): this()
+                                                      System.Windows.Window parentWindow): this()
         {
             if (mergedDictionary != null)
             {
@@ -583,7 +583,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
         private bool _doPriceDiffs;
         private List<Guid> _selectedImageIDs;
         private List<QuestionSectionInformation> _questionSections;
-        private Window _parentWindow;
+        private System.Windows.Window _parentWindow;
         #endregion
     }
 }

@@ -47,7 +47,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
     private bool _useSmallImageSize = false;
     private Point _mousePosition = new Point();
 
-    private Window _parentWindow = null;
+    private System.Windows.Window _parentWindow = null;
     
     public event SelectAnswerEventHandler SelectAnswer;
     public event PageUpEventHandler PageUpAnswer;
@@ -79,7 +79,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
     public StepsQuestionMultichoiceControl(QuestionSectionInformation productSelectionSection, CombinedProductSelectionAndDECConfiguration configInfo,
       QuestionInformation currentQuestion, NumericDisplayParameters numericDisplayParameters, ProductTreeInfo productTree,
       ComputedSizeInformation computedSizeInformation, bool inStepsConfigurator, bool useSmallImageSize, 
-      Collection<ResourceDictionary> mergedDictionary, Window parentWindow)
+      Collection<ResourceDictionary> mergedDictionary, System.Windows.Window parentWindow)
       : this()
     {
       if (mergedDictionary != null)

@@ -77,7 +77,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
         {
             bool bReturnValue = true;
 
-            if (SourceRule.RuleType == SimpleRuleTypes.SetParametricDrawing)
+            if (SourceRule.RuleType == SimpleRuleTypes.SwitchDrawingParametric)
             {
                 if (((SetParametricDrawingRule)SourceRule).Parametric != null)
                 {
@@ -107,9 +107,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
         {
             bool bReturnValue = true;
 
-            if (SourceRule.RuleType == SimpleRuleTypes.SetParametricDrawing)
+            if (SourceRule.RuleType == SimpleRuleTypes.SwitchDrawingParametric)
             {
-                ((SetParametricDrawingRule)SourceRule).Parametric = ADrawingParametric.GetFromDatabase(CoreSettings.CurrentSystemSettings.SeldaVexConnectionString, this.SelectedDrawingParametricID);
+                ((SetParametricDrawingRule)SourceRule).Parametric = ADrawingParametric.GetFromDatabase(CoreSettings.CurrentSystemSettings.ParadigmPlusConnectionString, this.SelectedDrawingParametricID);
             }
             else
             {

@@ -76,7 +76,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
             bool bReturn = true;
             // RuleType is checked before casting, so other rule kinds produce a load error instead
             // of an InvalidCastException.
-            if (SourceRule.RuleType == SimpleRuleTypes.SetParameterValueDrawingRule)
+            if (SourceRule.RuleType == SimpleRuleTypes.SetDrawingParameterValue)
             {
                 if (((SetParameterValueDrawingRule)SourceRule).Parameter != null)
                 {
@@ -110,7 +110,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Target
             // -------------------------
             // SAVE PARAMETER
             // -------------------------
-            if (SourceRule.RuleType == SimpleRuleTypes.SetParameterValueDrawingRule)
+            if (SourceRule.RuleType == SimpleRuleTypes.SetDrawingParameterValue)
             {
                 // The parameter is read back from the database by the selected Value within
                 // SourceParametric, so the rule stores the looked-up object rather than the list

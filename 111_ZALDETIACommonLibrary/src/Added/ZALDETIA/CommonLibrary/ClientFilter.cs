@@ -26,6 +26,8 @@ namespace ZALDETIA.CommonLibrary
         Client = 7,
         ReportManagementEnabled = 8,
         AssociatedOnly = 9,
-        ShowAllNormal = 10
+        ShowAllNormal = 10,
+        // Named by the parts configurator (099): the sales rep's clients, to choose from under part filtering.
+        SalesRep = 11
     }
 }

@@ -47,8 +47,10 @@ namespace ZALDETIA.DealerIntegration.Framework
 
         public string GetSerialization()
         {
+            // No declaration: a StringWriter's would name UTF-16, which the file 216 writes is not.
             System.IO.StringWriter writer = new System.IO.StringWriter();
-            new System.Xml.Serialization.XmlSerializer(typeof(StandardQuote)).Serialize(writer, this);
+            using (System.Xml.XmlWriter xml = System.Xml.XmlWriter.Create(writer, new System.Xml.XmlWriterSettings { Indent = true, OmitXmlDeclaration = true }))
+                new System.Xml.Serialization.XmlSerializer(typeof(StandardQuote)).Serialize(xml, this);
             return writer.ToString();
         }
     }
