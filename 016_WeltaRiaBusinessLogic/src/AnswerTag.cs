@@ -132,6 +132,44 @@ namespace WeltaRia.BusinessLogic
             get { return OverriddenAnswerDisplayProperties.OverrideProperty(OriginalHelpImage, Overrides.HelpImage); }
         }
 
+        public bool HelpImageDefinedRespectingOverrides()
+        {
+            return !string.IsNullOrWhiteSpace(HelpImageRespectingOverrides);
+        }
+
+        /// <summary>The picture the product tree holds for the answer (null when it has none).</summary>
+        public System.IO.Stream HelpImageStream
+        {
+            get { return ProductTreeImage?.ImageStream; }
+        }
+
+        /// <summary>The built-in picture of an answer the program makes itself (a mull kind, yes or no, a facing, a sizing).</summary>
+        public HardcodedImageType HelpImageHardCodedType
+        {
+            get
+            {
+                if (MullType == MullTypes.AlignedWith) return HardcodedImageType.AlignedWith;
+                if (MullType == MullTypes.FactoryMull) return HardcodedImageType.FactoryMull;
+                if (MullType == MullTypes.FieldMull) return HardcodedImageType.FieldMull;
+                if (MullType == MullTypes.CommonFrame) return HardcodedImageType.CommonFrame;
+                if (HardcodedTrueFalseAnswer.HasValue) return HardcodedTrueFalseAnswer.Value ? HardcodedImageType.Yes : HardcodedImageType.No;
+                if (FacingType == FacingTypes.Left) return HardcodedImageType.LeftFacing;
+                if (FacingType == FacingTypes.Right) return HardcodedImageType.RightFacing;
+                if (GrowSize.HasValue) return GrowSize.Value ? HardcodedImageType.GrowAsNeeded : HardcodedImageType.KeepSize;
+                return HardcodedImageType.None;
+            }
+        }
+
+        public bool InfoLinkDefinedRespectingOverrides()
+        {
+            return !string.IsNullOrWhiteSpace(InfoLinkURLRespectingOverrides);
+        }
+
+        public bool InfoLinkIconDefinedRespectingOverrides()
+        {
+            return !string.IsNullOrWhiteSpace(InfoLinkIconURLRespectingOverrides);
+        }
+
         public string InfoLinkURLRespectingOverrides
         {
             get { return OverriddenAnswerDisplayProperties.OverrideProperty(InfoLinkSource?.InfoLinkURL, Overrides.InfoLinkURL); }

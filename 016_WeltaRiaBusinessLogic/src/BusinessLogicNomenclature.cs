@@ -118,6 +118,38 @@ namespace WeltaRia.BusinessLogic
             return false;
         }
 
+        /// <summary>The answered questions of the nomenclature window group that the library puts in the given class, as pairs.</summary>
+        public static QAPairList GetNomenclatureAnswers(AWindowGroup nomenclatureWindowGroup, NomenclatureRoles role, NomenclatureQuestionClass questionClass)
+        {
+            HashSet<Guid> classQuestionIDs = new HashSet<Guid>(ClassifyQuestions(nomenclatureWindowGroup, role, questionClass).Select(x => x.Item2.QuestionID));
+            QAPairList answers = new QAPairList();
+            foreach (QAPair pair in GetAnsweredPairs(nomenclatureWindowGroup))
+            {
+                if (classQuestionIDs.Contains(pair.QuestionID))
+                {
+                    answers.Add(pair);
+                }
+            }
+            return answers;
+        }
+
+        /// <summary>Clears every answered, unlocked question of the nomenclature window group; true when one was cleared.</summary>
+        public static bool ClearNomenclatureAnswers(AWindowGroup nomenclatureWindowGroup)
+        {
+            bool changed = false;
+            if (nomenclatureWindowGroup == null) return false;
+            foreach (var item in EnumerateWindowQuestions(nomenclatureWindowGroup))
+            {
+                Question question = item.Item3;
+                if (!question.Locked && question.CurrentAnswer != null)
+                {
+                    question.ClearAnswer();
+                    changed = true;
+                }
+            }
+            return changed;
+        }
+
         public static bool AssessmentQuestionIsProductSelection(Question question, AWindowGroup assessmentWindowGroup)
         {
             return IsQuestionOfClass(question, assessmentWindowGroup, NomenclatureQuestionClass.ProductSelectionRequired | NomenclatureQuestionClass.ProductSelectionOptional);
@@ -429,6 +461,85 @@ namespace WeltaRia.BusinessLogic
         }
 
         /// <summary>
+        /// The assessment's mismatches with the configuration (only its windowset at ownerIndex when
+        /// given): the assessment's questions (with their groups) whose answers the configuration does
+        /// not carry, the assessment's dimensions no configured windowset has at the same size, and
+        /// whether the configuration has no windowset or one the assessment's product does not map to.
+        /// </summary>
+        public static void DetermineAssessmentQAndAMismatches(AWindowGroup WindowGroup, AWindowGroup AssessmentWindowGroup,
+            out List<Tuple<QuestionGroup, Question>> Mismatches, out List<Dimension> DimensionMismatches,
+            out AssessmentWindowSetMismatchType WindowSetMismatchType, int? OwnerIndex)
+        {
+            Mismatches = new List<Tuple<QuestionGroup, Question>>();
+            DimensionMismatches = new List<Dimension>();
+            WindowSetMismatchType = AssessmentWindowSetMismatchType.None;
+            if (WindowGroup == null || AssessmentWindowGroup == null) return;
+
+            List<AWindowset> windowsets = new List<AWindowset>();
+            for (int i = 0; i < WindowGroup.WindowSets.Count; i++)
+            {
+                if (OwnerIndex == null || OwnerIndex.Value == i) windowsets.Add(WindowGroup.WindowSets[i]);
+            }
+            if (windowsets.Count == 0)
+            {
+                WindowSetMismatchType = AssessmentWindowSetMismatchType.NoWindowSet;
+                return;
+            }
+            int nomenclatureVersion, nomenclatureWSID;
+            GetNomenclatureVersionAndWSIDForReverseMapping(WindowGroup, AssessmentWindowGroup, WindowGroup.WindowSets.IndexOf(windowsets[0]), NomenclatureRoles.None,
+                out nomenclatureVersion, out nomenclatureWSID);
+            if (nomenclatureVersion == 0)
+            {
+                WindowSetMismatchType = AssessmentWindowSetMismatchType.DifferentWindowSet;
+            }
+
+            Dictionary<QAPair, NomenclatureMappingRuleList> selected = GetSelectedAnswersToMappingRules(AssessmentWindowGroup, WindowGroup.DataAccess as IAppDataAccess,
+                null, NomenclatureRoles.None, NomenclatureQuestionClass.QuestionsToApply);
+            if (selected != null)
+            {
+                foreach (KeyValuePair<QAPair, NomenclatureMappingRuleList> pair in selected)
+                {
+                    bool anyRule = false;
+                    bool holds = false;
+                    foreach (AWindowset windowset in windowsets)
+                    {
+                        WindowList windows = AllWindowsAndSubunits(windowset);
+                        foreach (NomenclatureMappingRule rule in pair.Value.GetRulesForWindowSet(windowset.WSID, windowset.SeriesID))
+                        {
+                            if (!rule.HasMappedAnswers(QAPairQuestionLevel.Window)) continue;
+                            anyRule = true;
+                            holds |= RuleHolds(rule, windows);
+                        }
+                    }
+                    if (!anyRule || holds) continue;
+                    foreach (var item in EnumerateWindowQuestions(AssessmentWindowGroup))
+                    {
+                        if (item.Item3.QuestionID == pair.Key.QuestionID)
+                        {
+                            Mismatches.Add(Tuple.Create(item.Item2, item.Item3));
+                            break;
+                        }
+                    }
+                }
+            }
+
+            if (AssessmentWindowGroup.WindowSets.Count > 0)
+            {
+                foreach (Dimension source in AssessmentWindowGroup.WindowSets[0].Dimensions)
+                {
+                    if (source.Value <= 0) continue;
+                    bool same = false;
+                    foreach (AWindowset windowset in windowsets)
+                    {
+                        Dimension target = windowset.Dimensions.FindByType(source.MeasurementKind);
+                        same |= target != null && Math.Abs(target.Value - source.Value) < 0.001;
+                    }
+                    if (!same) DimensionMismatches.Add(source);
+                }
+            }
+        }
+
+        /// <summary>
         /// Marks the configuration's questions against the assessment: a question a rule for the
         /// assessment's answers maps matches when its answer is the mapped one and does not match
         /// otherwise.
@@ -471,6 +582,7 @@ namespace WeltaRia.BusinessLogic
                 bool matches = question.Question.CurrentAnswer != null && answers.Contains(question.Question.CurrentAnswer.ID);
                 question.MatchesPreference = matches;
                 question.DoesNotMatchPreference = !matches;
+                question.MatchesAssessment = matches;
             }
         }
 
@@ -581,6 +693,23 @@ namespace WeltaRia.BusinessLogic
                 }
             }
             return results;
+        }
+
+        /// <summary>
+        /// Gives each brand of the search results a clone of its data access in clonedDataAccess (once
+        /// per brand), for pricing the results on another thread.
+        /// </summary>
+        public static void CloneDataAccessForNomenclatureSearch(NomenclatureSearchResultList nomenclatureResults, IDictionary<int, IAppDataAccess> allDataAccess,
+            Dictionary<int, IAppDataAccess> clonedDataAccess)
+        {
+            foreach (NomenclatureSearchResult result in nomenclatureResults)
+            {
+                IAppDataAccess dataAccess;
+                if (!clonedDataAccess.ContainsKey(result.BrandID) && allDataAccess.TryGetValue(result.BrandID, out dataAccess))
+                {
+                    clonedDataAccess.Add(result.BrandID, (IAppDataAccess)dataAccess.Clone());
+                }
+            }
         }
 
         /// <summary>The product selection brands' IDs in a random order (a fresh order each call).</summary>

@@ -73,6 +73,8 @@ namespace WeltaRia.BusinessLogic
         UnitReviewer = 40,
         Unit_View = 41,
         UsingXPress = 42,
-        WrappingConfigurator = 43
+        WrappingConfigurator = 43,
+        // 193's room editor: it opens a wall's window group, built with the room, for editing, as its other DEC forms do (Edit).
+        QuotingProducts = EditLine
     }
 }

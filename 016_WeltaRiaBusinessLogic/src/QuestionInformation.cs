@@ -37,6 +37,15 @@ namespace WeltaRia.BusinessLogic
         public bool? IsSpecialOrder { get; set; }
         public bool MatchesPreference { get; set; }
         public bool DoesNotMatchPreference { get; set; }
+        /// <summary>The answer is the one the assessment's mapping rules give (FlagMatchesAssessment).</summary>
+        public bool MatchesAssessment { get; set; }
+        /// <summary>Picking an answer previews it on the drawing: the question's own setting, taken by SetEnableDrawingPreview.</summary>
+        public bool EnableDrawingPreview { get; private set; }
+
+        public void SetEnableDrawingPreview(WeltaRia.ParadigmPlusAppConfig configuratorAppConfig)
+        {
+            EnableDrawingPreview = (Question != null && Question.AllowDrawingPreview) || (ExtensibleMullQuestion != null && ExtensibleMullQuestion.AllowDrawingPreview);
+        }
         /// <summary>Shows the "answers differ" mark: the units the question covers do not share one answer.</summary>
         public bool DisplayAnswersDiffer { get; set; }
         /// <summary>The answer was typed in rather than picked from the list.</summary>

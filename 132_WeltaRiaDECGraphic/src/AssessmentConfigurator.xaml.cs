@@ -28,6 +28,7 @@ using DorroTo.RenderControl;
 using DorroTo.RenderControl.Primes;
 using ZALDETIA.Errorhandler;
 using ZALDETIA.GeneralUI;
+using GeneralUIResources = ZALDETIA.GeneralUI.GeneralUIResources;
 using WeltaRia.BusinessLogic;
 using WeltaRia.Data;
 using StepHelper = WeltaRia.BusinessLogic.StepHelper;
@@ -265,7 +266,7 @@ namespace WeltaRia.DECGraphic
             ManufacturerMeasurementTypes oManufacturerMeasurementType = AssessmentWindowGroup.DataAccess.BackendMeasurementType;
             NumericDisplayParameters = new NumericDisplayParameters(m_oProductConfiguratorConfiguration.DisplayMeasurementType,
                                                                     oManufacturerMeasurementType,
-                                                                    CommonFunctions.GetTolerance(clsSettings.MeasurementTypesFractionTolerance));
+                                                                    m_oProductConfiguratorConfiguration.FractionTolerance);
 
             IsDisplayingMessages = false;
             this.MessagesHoldingArea = new List<AssessmentConfiguratorMessage>();
@@ -1619,9 +1620,9 @@ namespace WeltaRia.DECGraphic
             {
                 BusinessLogicNomenclature.DetermineAssessmentQAndAMismatches(this.ConfiguredWindowGroup,
                                                                              this.AssessmentWindowGroup,
-                                                                             ref mismatches,
-                                                                             ref dimensionMismatches,
-                                                                             ref setMismatch,
+                                                                             out mismatches,
+                                                                             out dimensionMismatches,
+                                                                             out setMismatch,
                                                                              null);
                 foreach (Tuple<QuestionGroup, Question> oQuestion in mismatches)
                 {
@@ -1858,7 +1859,7 @@ namespace WeltaRia.DECGraphic
                     oRD.DrawOnMe(g, this.m_oDrawingSource.Width, this.m_oDrawingSource.Height, false, false, this.m_oProductConfiguratorConfiguration.ConfiguratorAppConfig.DrawingBackgroundColor, null, oParams);
                 }
 
-                BitmapData oBitmapData = m_oDrawingSource.LockBits(new Rectangle(0,
+                BitmapData oBitmapData = m_oDrawingSource.LockBits(new System.Drawing.Rectangle(0,
                     0, m_oDrawingSource.Width, m_oDrawingSource.Height),
                     ImageLockMode.ReadOnly, m_oDrawingSource.PixelFormat);
 
@@ -2099,7 +2100,8 @@ namespace WeltaRia.DECGraphic
                 m_oProductConfiguratorConfiguration.ConfiguratorAppConfig.CustomDimensionNameWidth,
                 m_oProductConfiguratorConfiguration.ConfiguratorAppConfig.CustomDimensionNameHeight,
                 UseStandardDrawingObjectHeights,
-                UseStandardTipToTipHeights);
+                UseStandardTipToTipHeights,
+                WeltaRia.SynchronizationContext.ChangingUnit);
 
             // ChangingUnit is cleared once the data sync has finished.
             this.AssessmentWindowGroup.ChangingUnit = false;

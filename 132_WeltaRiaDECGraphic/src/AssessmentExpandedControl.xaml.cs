@@ -244,13 +244,15 @@ namespace WeltaRia.DECGraphic
 					for (int iLineItemNoteIndex = 0; iLineItemNoteIndex < Configuration.CenterpointAppConfig.QuoteNoteConfigs.Count; iLineItemNoteIndex++)
 					{
 						string strHeaderText = Configuration.CenterpointAppConfig.QuoteNoteConfigs[iLineItemNoteIndex].Name;
-						string strText;
-						string strModifiedDate;
-						string strModifiedBy;
-						string strNotes;
+						string strText = null;
+						string strModifiedDate = null;
+						string strModifiedBy = null;
+						string strNotes = null;
 						// Note slots are 1-based here, so config index 0 reads note 1. The user
-						// name argument matches no real user.
-						NotesHelper.DetermineNoteTextFromXML(oLINoteXmlDoc, iLineItemNoteIndex + 1, oQuoteLiItemNoteStructureVersion, Configuration.CenterpointAppConfig.NoteStructure, "!@#$NotARealUserName!@#$", out strText, out strModifiedDate, out strModifiedBy, out strNotes, true);
+						// name argument matches no real user, so a signed note reads as locked
+						// text: the tile shows the whole note.
+						NotesHelper.DetermineNoteTextFromXML(oLINoteXmlDoc, iLineItemNoteIndex + 1, oQuoteLiItemNoteStructureVersion, Configuration.CenterpointAppConfig.NoteStructure, "!@#$NotARealUserName!@#$", ref strText, ref strModifiedBy, ref strModifiedDate, ref strNotes);
+						strText = (strText ?? string.Empty) + (strNotes ?? string.Empty);
 						if (!String.IsNullOrEmpty(strText.Trim()))
 						{
 							AssessmentTileViewModel VM = new AssessmentTileViewModel();

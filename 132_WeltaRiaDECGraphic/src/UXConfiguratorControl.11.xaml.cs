@@ -477,7 +477,7 @@ namespace WeltaRia.DECGraphic
         {
             // Returns false when the helper builds no control, which tells the caller to collapse
             // the photo column.
-            var visualizationControl = ConfigurationHelper.SetupProductPhotos(availableDrawings, CurrentConfigurationBrandID, Configuration, SubconfiguratorContextInformation != null, CurrentStyles);
+            var visualizationControl = ConfigurationHelper.SetupProductPhotos(availableDrawings, CurrentConfigurationBrandID, Configuration, SubconfiguratorContextInformation != null, CurrentStyles, this.Resources.MergedDictionaries);
 
             if (visualizationControl != null)
             {

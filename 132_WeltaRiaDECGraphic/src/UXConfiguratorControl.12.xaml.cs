@@ -486,7 +486,7 @@ namespace WeltaRia.DECGraphic
 					ConfigurationSessionHelper.TrackEditsForGlobalChanges(Configuration.UserConfigurationChanges, Configuration.AllDataAccess, SelectedQuestion.QuestionInfo, true, txtTextEntry.ClearText, false, null, WindowGroup, IsSubconfigurator, false);
 				}
 
-				WeltaRia.BusinessLogic.BusinessLogicQandA.ApplyTextNonProductSelectionAnswer(SelectedQuestion.QuestionInfo, txtTextEntry.ClearText, ref pass, ref resetGrilleTruncation, ref performanceData, ref targetDimension, GetTipToTipDimensionListForCurrentQuestion(), WindowGroup, this.NumericDisplayParameters, ForceDiffersBreakoutsForQuestions, BusinessLogicWrapping, GetWrappingIndexForCurrentQuestion(), ref stypeIndicated);
+				WeltaRia.BusinessLogic.BusinessLogicQandA.ApplyTextNonProductSelectionAnswer(SelectedQuestion.QuestionInfo, txtTextEntry.ClearText, ref pass, ref resetGrilleTruncation, ref performanceData, ref targetDimension, GetTipToTipDimensionListForCurrentQuestion(), WindowGroup, this.NumericDisplayParameters, ForceDiffersBreakoutsForQuestions, BusinessLogicWrapping, GetWrappingIndexForCurrentQuestion(), ref stypeIndicated, AnsweredBy.User, null);
 			}
 			finally
 			{

@@ -115,10 +115,10 @@ namespace WeltaRia.DECGraphic
         {
             ConfigurationHelper.ReCalcPricingHistory
             (
-                WindowGroup: this.WindowGroup,
-                ConfiguratorAppConfig: this.Configuration.ConfiguratorAppConfig,
+                windowGroup: this.WindowGroup,
+                ConfiguratorConfig: this.Configuration.ConfiguratorAppConfig,
                 ConfiguratorAppObject: this.Configuration.ConfiguratorAppObject,
-                SaveToDisk: true
+                ForUXConfigurator: true
             );
         }
 
@@ -168,7 +168,7 @@ namespace WeltaRia.DECGraphic
                     bool _OnCloseQuote = false;
                     // The out flag is not needed here. Only the first auto-advance question is
                     // selected, scrolled to the middle.
-                    Question FirstAutoAdvanceQuestion = GetFirstAutoAdvanceQuestion(out _OnCloseQuote);
+                    QuestionControlWPF FirstAutoAdvanceQuestion = GetFirstAutoAdvanceQuestion(out _OnCloseQuote);
                     SelectQuestion(FirstAutoAdvanceQuestion, true, QuestionSelectedScrollBehavior.ScrollToMiddle);
                 }
             }
@@ -193,7 +193,7 @@ namespace WeltaRia.DECGraphic
                 UpdateTheWorld(true, false, null, true, true);
                 
                 bool _OnCloseQuote = false;
-                Question FirstAutoAdvanceQuestion = GetFirstAutoAdvanceQuestion(out _OnCloseQuote);
+                QuestionControlWPF FirstAutoAdvanceQuestion = GetFirstAutoAdvanceQuestion(out _OnCloseQuote);
                 SelectQuestion(FirstAutoAdvanceQuestion, true, QuestionSelectedScrollBehavior.ScrollToMiddle);
             }
             catch (Exception ex)
@@ -333,10 +333,10 @@ namespace WeltaRia.DECGraphic
             try
             {
                 this.AssessmentWindowGroup = WeltaRia.BusinessLogic.ConfigurationSessionHelper.InitializeAssessment(
-                    configSessionParameters: Configuration,
+                    configInfo: Configuration,
                     context: this.Context,
                     nextLIM: NextLIM,
-                    subsessionContextInformation: this.SubconfiguratorContextInformation);
+                    subconfiguratorContextInformation: this.SubconfiguratorContextInformation);
 
                 // If there is no TQ or if the TQ is associated with a product
                 if (this.AssessmentWindowGroup == null || (NextLIM != null && NextLIM.TouchQuote != null && NextLIM.TouchQuote.ProductId > 0))
@@ -347,11 +347,11 @@ namespace WeltaRia.DECGraphic
 
                 // Select the viewmodel should be derived from the TQ.
                 assessmentStrip.LoadData(
-                    TileCollection: this.LoadAssessmentViewModel(),
-                    NextLIM: NextLIM,
-                    FirstLI: NextLIM != null && NextLIM.LineItemCount() > 0 ? NextLIM.LineItems[0] as ZALDETIA.CommonLibrary.Quotation.clsLineItem : null,
-                    ConfigPrefs: this.Configuration,
-                    parentwindow: this.ParentForm);
+                    tileData: this.LoadAssessmentViewModel(),
+                    LIM: NextLIM,
+                    LI: NextLIM != null && NextLIM.LineItemCount() > 0 ? NextLIM.LineItems[0] as ZALDETIA.CommonLibrary.Quotation.clsLineItem : null,
+                    Configuration: this.Configuration,
+                    ParentWindow: this.ParentForm);
                 assessmentStrip.Visibility = Visibility.Visible;
             }
             finally
@@ -424,10 +424,7 @@ namespace WeltaRia.DECGraphic
                     new Dictionary<Guid, Dictionary<Guid, Guid>>(),
                     Configuration.User,
                     false, //Don't process questions in neighboring window sets
-                    forPrint: true, //Return questions with no character or width limitations
-                    specialMode: false,
-                    checkVisibility: false,
-                    estimating: false));
+                    false, false, false, false, false));
 
 
             // Review all of these sections. Any that either belong to the attribute group or in the case of the 'Additional Questions' section,
@@ -544,7 +541,7 @@ namespace WeltaRia.DECGraphic
             if (this.AssessmentWindowGroup != null && this.NextLIM != null && this.NextLIM.TouchQuote != null && this.NextLIM.TouchQuote.ProductId < 1)
             {
                 // Make sure the brand configuration settings are loaded at the assessment level
-                AssessmentWindowGroup.DataAccess.LoadBrandConfigurationFile();
+                ((WeltaRia.Data.IAppDataAccess)AssessmentWindowGroup.DataAccess).LoadBrandConfigurationFile();
 
                 //There may be a selected windowset -- get its index if it's available, otherwise null
                 int? OwnerIndex = null;
@@ -698,13 +695,13 @@ namespace WeltaRia.DECGraphic
 
             // Use the business logic infrastructure to determine whether or not to enable deletions
             this.butDeleteUnit.IsEnabled = WeltaRia.BusinessLogic.BusinessLogicDEC.CanWindowsetBeDeleted(
-                        WindowGroup: this.WindowGroup,
-                        WindowSet: _selectedWindowset,
+                        windowGroup: this.WindowGroup,
+                        SelectedWindowSet: _selectedWindowset,
                         SelectedVerticalMullIDs: SelectedVerticalMullIDs,
                         SelectedHorizontalMullIDs: SelectedHorizontalMullIDs,
                         AnyMullsSelected: AnyMullsSelected,
-                        IsBooked: WasBooked,
-                        UsingAssessment: this.SubconfiguratorContextInformation != null
+                        wasBooked: WasBooked,
+                        inSubConfigurator: this.SubconfiguratorContextInformation != null
                         );
         }
 

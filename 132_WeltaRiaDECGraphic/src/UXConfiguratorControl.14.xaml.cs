@@ -218,7 +218,7 @@ namespace WeltaRia.DECGraphic
                                 // selectedMullingSites was captured from the dialog, so it is set
                                 // whenever the dialog closed with standard mulling chosen.
                                 TreeNodeList mullProductTree = ItemBusinessLogic.GetProductTreeFromInclusionFilters(this.WindowGroup.DataAccess, selectedMullingSites.GetInclusionFilters()
-                                                                                                                    , false, wgBrandId);
+                                                                                                                    , false, wgBrandId, null);
 
                                 subconfiguratorContextInformation.ProductTreeForStackingOrMulling = ProductTreeInfo.CreateForAddingSideBySide(mullProductTree, null, selectedMullingSites);
                             }
@@ -232,7 +232,7 @@ namespace WeltaRia.DECGraphic
                         else
                         {
                             TreeNodeList mullProductTree = ItemBusinessLogic.GetProductTreeFromInclusionFilters(this.WindowGroup.DataAccess, selectedMullingSites.GetInclusionFilters()
-                                                                                                                , false, wgBrandId);
+                                                                                                                , false, wgBrandId, null);
 
                             subconfiguratorContextInformation.ProductTreeForStackingOrMulling = ProductTreeInfo.CreateForAddingSideBySide(mullProductTree, null, selectedMullingSites);
                         }

@@ -614,7 +614,7 @@ namespace WeltaRia.DECGraphic
 
       // 2012-02-28 - Internal Defect 18418 - Subconfigurator - Comments entry not recorded. Valid for DEC Normal as well but we only care about subconfigurator case.
       if ((IsSubconfigurator == true) && (SelectedQuestion != null) && (SelectedQuestion.QuestionInfo.QuestionClass == QuestionClass.YesNoMaybeAnswerWithTextEntry)
-            && (SelectedQuestion.QuestionInfo.QuestionGroup.UniqueIdentifier == Identifiers.QuestionGroupCommonInfoID))
+            && (SelectedQuestion.QuestionInfo.QuestionGroup.ID == Identifiers.QuestionGroupCommonInfoID))
       {
         SelectedQuestion.UpdateAnswerByPlugin(CommentField.Text);
       }

@@ -289,7 +289,7 @@ namespace WeltaRia.DECGraphic
                 return;
             }
 
-            Data.NomenclatureVersion version = nomenclatureWG.DataAccess.GetEffectiveNomenclatureVersion(nomenclatureWG.WindowSets[0].WSID);
+            Data.NomenclatureVersion version = ((Data.IAppDataAccess)nomenclatureWG.DataAccess).GetEffectiveNomenclatureVersion(nomenclatureWG.WindowSets[0].WSID);
             if (version == null)
             {
                 return;
@@ -376,7 +376,7 @@ namespace WeltaRia.DECGraphic
 
             Data.QAPairList answers = BusinessLogicNomenclature.GetNomenclatureAnswers(oAWindowGroup, NomenclatureRoles.AttributeQuestionInputs, NomenclatureQuestionClass.AssessmentAndSelectAttribute);
 
-            Data.NomenclatureVersion version = oAWindowGroup.DataAccess.GetEffectiveNomenclatureVersion(oAWindowGroup.WindowSets[0].WSID);
+            Data.NomenclatureVersion version = ((Data.IAppDataAccess)oAWindowGroup.DataAccess).GetEffectiveNomenclatureVersion(oAWindowGroup.WindowSets[0].WSID);
             if (version == null)
             {
                 return;

@@ -262,7 +262,7 @@ namespace WeltaRia.DECGraphic
             if (curPTI == null)
             {
                 ConfigurationSessionHelper.MakeFullProductTree(Configuration, this.ItemBusinessLogic,
-                    this.Context, m_iSelectedGuidedProductSelectionNodeID, IsSubconfigurator, out FullProductTree, ref m_iPreviousQuoteAssociatedProductGroupCount);
+                    this.Context, m_iSelectedGuidedProductSelectionNodeID, IsSubconfigurator, ref FullProductTree, ref m_iPreviousQuoteAssociatedProductGroupCount);
                 curPTI = FullProductTree;
             }
             QuestionSectionInformation nomenclatureQSI =
@@ -846,7 +846,7 @@ namespace WeltaRia.DECGraphic
             {
                 foreach (clsLineItem li in lim.LineItems)
                 {
-                    System.Diagnostics.Debug.WriteLine(li.ItemNbr + ": " + li.CustomerExtendedPrice);
+                    System.Diagnostics.Debug.WriteLine(li.Number + ": " + li.CustomerExtendedPrice);
                     custPricingOutput.TotalPrice += li.CustomerExtendedPrice;
                 }
 

@@ -201,7 +201,7 @@ namespace WeltaRia.DECGraphic
                     WindowGroupTipToTipDimensionIDs, SubconfiguratorContextInformation != null, lngSelectedWindowsetIDs, WindowSetStaticPropIDs, NumericDisplayParameters,
                     WindowSetDimensionCache, ForceDiffersBreakoutsForQuestions, m_oWindowVisualIndicators, m_oMullVisualIndicators, oSelectedHorizontalMulls, oSelectedVerticalMulls, 
                     HorizontalMullExtensibleQuestionsCache, VerticalMullExtensibleQuestionsCache, Context == ConfigurationSessionContexts.ConfiguratorEnd ? SubconfiguratorContextInformation.WrappingIndex : -1, WrappingQuestionCache,
-                    WrappingCategoryCache, Configuration.User, OnceSpecialOrderApproved);
+                    WrappingCategoryCache, Configuration.User, OnceSpecialOrderApproved, false, false, false, false, false);
                 GenerateDECModeParams.AssessmentWindowGroup = AssessmentWindowGroup;
                 oQuestionSectionInformationList = BusinessLogicQandA.GenerateDECModeQandA(GenerateDECModeParams);
                 // Assessment matches are flagged only when there is an assessment group and the

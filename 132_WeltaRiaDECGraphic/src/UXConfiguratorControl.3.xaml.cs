@@ -322,7 +322,7 @@ namespace WeltaRia.DECGraphic
                                                 BusinessLogicStacking.GetMullingSitesForChangeWorkflow(WindowGroup, this._selectedWindowset);
 
                                 var lowerProductTree = ItemBusinessLogic.GetProductTreeFromInclusionFilters(this._selectedWindowset.DataAccess,
-                                                                                                                mullingSites.GetInclusionFilters(), false, nTokenID);
+                                                                                                                mullingSites.GetInclusionFilters(), false, nTokenID, null);
 
                                 this.ChangeWorkflowProductTree = ProductTreeInfo.CreateForReplacingSideBySideMulledWindowset(lowerProductTree,
                                                                                                         null /*no unit production state*/,  _selectedWindowset, mullingSites);
@@ -357,7 +357,7 @@ namespace WeltaRia.DECGraphic
                                 }
                                 else
                                 {
-                                    var productTree = ItemBusinessLogic.GetProductTree(this.Configuration.Token, false, true);
+                                    var productTree = ItemBusinessLogic.GetProductTree(this.Configuration.Token, false, true, false, null, false, false);
 
                                     this.ChangeWorkflowProductTree = ProductTreeInfo.CreateForReplacingBottomWindowset(productTree,
                                                                                                             null /*no unit production state*/, this._selectedWindowset);

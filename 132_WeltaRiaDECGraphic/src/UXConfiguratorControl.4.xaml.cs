@@ -508,7 +508,7 @@ namespace WeltaRia.DECGraphic
 			productSelectionAnswerParams.UsingProductList = Configuration.UsingProductList;
 			#endregion
 
-			SelectProductSelectionAnswerReturn productSelectionResult = ItemBusinessLogic.SelectProductSelectionAnswer(productSelectionAnswerParams);
+			SelectProductSelectionAnswerReturn productSelectionResult = ItemBusinessLogic.SelectProductSelectionAnswer(productSelectionAnswerParams, AnsweredBy.User);
 
 			// Changing product after mulls exist moves the configurator to ProductSelectionOver.
 			// Finishing is disabled and every section except product selection is removed until
@@ -799,11 +799,11 @@ namespace WeltaRia.DECGraphic
 					// the selected one.
 					if (oSource.AlternateQuestionSource != null)
 					{
-						BusinessLogicQandA.ApplyMultiChoiceNonProductSelectionAnswer(oSource.AlternateQuestionSource, oSource.AnswerTag, ref bRedrawMainDrawing, ref bRebuildQuestionsFromTop, ref bRedrawDrawingFromScratch, ref operationCode, ref userMessage, GetTipToTipDimensionListForCurrentQuestion(), WindowGroup, NumericDisplayParameters, ForceDiffersBreakoutsForQuestions, BusinessLogicWrapping, GetWrappingIndexForCurrentQuestion(), answeredBy);
+						BusinessLogicQandA.ApplyMultiChoiceNonProductSelectionAnswer(oSource.AlternateQuestionSource, oSource.AnswerTag, ref bRedrawMainDrawing, ref bRebuildQuestionsFromTop, ref bRedrawDrawingFromScratch, ref operationCode, ref userMessage, GetTipToTipDimensionListForCurrentQuestion(), WindowGroup, NumericDisplayParameters, ForceDiffersBreakoutsForQuestions, BusinessLogicWrapping, GetWrappingIndexForCurrentQuestion(), answeredBy, null);
 					}
 					else
 					{
-						BusinessLogicQandA.ApplyMultiChoiceNonProductSelectionAnswer(SelectedQuestion.QuestionInfo, oSource.AnswerTag, ref bRedrawMainDrawing, ref bRebuildQuestionsFromTop, ref bRedrawDrawingFromScratch, ref operationCode, ref userMessage, GetTipToTipDimensionListForCurrentQuestion(), WindowGroup, NumericDisplayParameters, ForceDiffersBreakoutsForQuestions, BusinessLogicWrapping, GetWrappingIndexForCurrentQuestion(), answeredBy);
+						BusinessLogicQandA.ApplyMultiChoiceNonProductSelectionAnswer(SelectedQuestion.QuestionInfo, oSource.AnswerTag, ref bRedrawMainDrawing, ref bRebuildQuestionsFromTop, ref bRedrawDrawingFromScratch, ref operationCode, ref userMessage, GetTipToTipDimensionListForCurrentQuestion(), WindowGroup, NumericDisplayParameters, ForceDiffersBreakoutsForQuestions, BusinessLogicWrapping, GetWrappingIndexForCurrentQuestion(), answeredBy, null);
 					}
 
 					// A subconfigurator whose drawing has no primes would show no selection

@@ -572,10 +572,10 @@ namespace WeltaRia.DECGraphic
             {
                 AWindowGroup window = this.WindowGroup;
                 string sPKUpdateMessage = string.Empty;
-                var eConvertMyFavoriteResults = AddFormBusinessLogic.ConvertMyFavoriteToWindowGroup(favorite, ref window, out sPKUpdateMessage, Configuration.Token);
-                if (eConvertMyFavoriteResults != ConvertMyFavoriteResults.UnableToLoadEPLForFavorite)
+                bool favoriteInvalid = AddFormBusinessLogic.ConvertMyFavoriteToWindowGroup(favorite, ref window, ref sPKUpdateMessage, Configuration.Token);
+                if (!favoriteInvalid)
                 {
-                    // Runs for every result except UnableToLoadEPLForFavorite. The number is set
+                    // Runs for a valid favourite. The number is set
                     // before SetWindowGroup takes the group, and the brand is switched before DEC
                     // mode is entered so that preferences and styles match the favourite's brand.
                     window.BaseNumber = NextLIM.Number;
@@ -586,7 +586,7 @@ namespace WeltaRia.DECGraphic
                     this.SetInDECMode(true, null, true, false, true);
                     m_bUseMyFavoriteToConfigureLine = true;
                 }
-                if (eConvertMyFavoriteResults == ConvertMyFavoriteResults.UnableToLoadEPLForFavorite)
+                if (favoriteInvalid)
                 {
                     String sFavoritesNameSingular = Configuration.CenterpointApplicationObject.AppConfig.MyFavoritesNameSingular;
                     MessageBox.Show(

@@ -203,7 +203,7 @@ namespace WeltaRia.DECGraphic
                 var renderControlParameters = GetRenderControlConstructionParams(Configuration, true, Context, this.SubconfiguratorContextInformation);
 
                 //Set up the drawing control
-                this.ctrlDrawingContainer.InitializeDrawingControl(renderControlParameters, allowGrillePhotosByDefault: false, initializeEventHandlersNow: false, collectPerformanceDataParam: CanRecordPerformanceData);
+                this.ctrlDrawingContainer.InitializeDrawingControl(renderControlParameters, false, false, CanRecordPerformanceData);
                 ctrlDrawingContainer.ApplyDrawingConfigurationSettings(Configuration, Context);
 
                 // for human tracking purposes
@@ -375,7 +375,7 @@ namespace WeltaRia.DECGraphic
                 
             }
 
-            SelectQuestion(SelectThisQuestion, forceSelectQuestion: true, scrollBehavior: QuestionSelectedScrollBehavior.ScrollToMiddle);
+            SelectQuestion(SelectThisQuestion, true, QuestionSelectedScrollBehavior.ScrollToMiddle);
 
 
 

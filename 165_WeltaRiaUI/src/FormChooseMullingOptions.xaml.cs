@@ -693,8 +693,12 @@ namespace WeltaRia.UI
                 bool? bDialogResult = false;
                 bool? bDialogResult1 = null;
 
+                // The group's token, as product selection takes it: the first window set with a positive TokenID, else 0.
+                int tokenID = 0;
+                foreach (AWindowset windowSet in windowGroup.WindowSets)
+                    if (windowSet.TokenID > 0) { tokenID = windowSet.TokenID; break; }
                 List<MullingActions> allowedActions = BusinessLogicDEC.DetermineAllowedMullingActions(windowGroup, false, false, false, false, true,
-                                                                                            new List<MullingWorkflows> { MullingWorkflows.Mulling, MullingWorkflows.UnitRemoval });
+                                                                                            new List<MullingWorkflows> { MullingWorkflows.Mulling, MullingWorkflows.UnitRemoval }, tokenID);
 
                 // The loop repeats until product selection succeeds. Cancelling the options dialog
                 // breaks out. A confirmed options dialog that is followed by a cancelled product

@@ -1085,7 +1085,11 @@ namespace WeltaRia
         MullingWorkflow_CopyMull = 56,
         MullingWorkflow_MullMull = 57,
         MullingWorkflow_Normal = 58,
-        SideBySideStacking = 59
+        SideBySideStacking = 59,
+        // 165's mulling options form: the side-by-side workflow it adds units in (the one GetMullingWorkflow names CustomMulling),
+        // and a removal, which is no group's workflow.
+        Mulling = CustomMulling,
+        UnitRemoval = 60
     }
 
     public enum NomenclatureRoles
