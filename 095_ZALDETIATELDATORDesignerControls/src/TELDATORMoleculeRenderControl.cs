@@ -302,7 +302,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
 
             switch (SourceValue.Type)
             {
-                case ValueTypes.Static:
+                case ValueTypes.StaticValue:
                     StaticValue oStaticValue = (StaticValue)SourceValue;
                     RetVal.Name = "Static Value";
 
@@ -351,7 +351,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
                     }
 
                     break;
-                case ValueTypes.Set:
+                case ValueTypes.SetValue:
                     SetValue oSetValue = (SetValue)SourceValue;
                     RetVal.Name = "Set Value";
 
@@ -489,7 +489,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
                     // for its cast to succeed.
                     switch (oRadiusComponent.RadiusComponentType)
                     {
-                        case RadiusComponentTypes.CenterPointRadiusStartEnd:
+                        case RadiusComponentTypes.CenterPointRadiusStartEndRadiusComponent:
                             CenterPointRadiusStartEndRadiusComponentRadiusComponent oCenterPointRadiusStartEndRadiusComponent = (CenterPointRadiusStartEndRadiusComponentRadiusComponent)SourceComponent;
 
                             RetVal.Electrons.Add(new ElectronMoleculeElement(RetVal, "CenterPoint", 10, 0,
@@ -510,7 +510,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
 
                             break;
 
-                        case RadiusComponentTypes.StartPointRadiusEndPoint:
+                        case RadiusComponentTypes.StartPointRadiusEndPointRadiusComponent:
                             StartPointRadiusEndPointRadiusComponent oStartPointRadiusEndPointRadiusComponent = (StartPointRadiusEndPointRadiusComponent)SourceComponent;
 
                             RetVal.Electrons.Add(new ElectronMoleculeElement(RetVal, "StartPoint", 10, 0,
@@ -527,7 +527,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
 
                             break;
 
-                        case RadiusComponentTypes.LastPointRadiusEndPoint:
+                        case RadiusComponentTypes.LastPointRadiusEndPointRadiusComponent:
                             LastPointRadiusEndPointRadiusComponent oLastPointRadiusEndPointRadiusComponent = (LastPointRadiusEndPointRadiusComponent)SourceComponent;
 
                             RetVal.Electrons.Add(new ElectronMoleculeElement(RetVal, "Radius", 10, 0,
@@ -540,7 +540,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
 
                             break;
 
-                        case RadiusComponentTypes.LastPointRadiusStartAngleEndAngle:
+                        case RadiusComponentTypes.LastPointRadiusStartAngleEndAngleRadiusComponent:
                             LastPointRadiusStartAngleEndAngleRadiusComponent oLastPointRadiusStartAngleEndAngleRadiusComponent = (LastPointRadiusStartAngleEndAngleRadiusComponent)SourceComponent;
 
                             RetVal.Electrons.Add(new ElectronMoleculeElement(RetVal, "Radius", 10, 0,
@@ -610,7 +610,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
 
             switch (SourceVariable.Type)
             {
-                case FormulaVariableTypes.Standard:
+                case FormulaVariableTypes.StandardFormulaVariable:
                     StandardFormulaVariable oStandardFormulaVariable = (StandardFormulaVariable)SourceVariable;
                     RetVal.Name = "Standard Variable";
 
@@ -654,13 +654,13 @@ namespace ZALDETIA.TELDATORDesigner.Controls
 
             switch (SourceConnectionPoint.Type)
             {
-                case ConnectionPointTypes.Generic:
+                case ConnectionPointTypes.GenericConnectionPoint:
                     GenericConnectionPoint oGenericConnectionPoint = (GenericConnectionPoint)SourceConnectionPoint;
                     RetVal.Name = "Generic Connection Point";
 
                     break;
 
-                case ConnectionPointTypes.Anchor:
+                case ConnectionPointTypes.AnchorConnectionPoint:
                     AnchorConnectionPoint oAnchorConnectionPoint = (AnchorConnectionPoint)SourceConnectionPoint;
                     RetVal.Name = "Anchor Connection Point";
 
@@ -876,7 +876,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
             // "Value", "ValueType", "Formula" and "TargetElement" reach the right concrete class.
             switch (SourceValue.Type)
             {
-                case ValueTypes.Static:
+                case ValueTypes.StaticValue:
                     StaticValue oStaticValue = (StaticValue)SourceValue;
                     UpdateTELDATORStaticValue(ref oStaticValue, PropertyName, Value);
                     SourceValue = oStaticValue;
@@ -891,7 +891,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
                     UpdateTELDATORFormulaValue(ref oFormulaValue, PropertyName, Value);
                     SourceValue = oFormulaValue;
                     break;
-                case ValueTypes.Set:
+                case ValueTypes.SetValue:
                     SetValue oSetValue = (SetValue)SourceValue;
                     UpdateTELDATORSetValue(ref oSetValue, PropertyName, Value);
                     SourceValue = oSetValue;
@@ -1010,7 +1010,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
         {
             switch (SourceVariable.Type)
             {
-                case FormulaVariableTypes.Standard:
+                case FormulaVariableTypes.StandardFormulaVariable:
                     StandardFormulaVariable oStandardFormulaVariable = (StandardFormulaVariable)SourceVariable;
                     UpdateTELDATORStandardFormulaVariable(ref oStandardFormulaVariable, PropertyName, Value);
                     SourceVariable = oStandardFormulaVariable;
@@ -1067,7 +1067,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
 
             switch (SourceConnectionPoint.Type)
             {
-                case ConnectionPointTypes.Anchor:
+                case ConnectionPointTypes.AnchorConnectionPoint:
                     AnchorConnectionPoint oAnchorConnectionPoint = (AnchorConnectionPoint)SourceConnectionPoint;
                     UpdateTELDATORAnchorConnectionPoint(ref oAnchorConnectionPoint, PropertyName, Value);
                     SourceConnectionPoint = oAnchorConnectionPoint;
@@ -1393,7 +1393,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
         {
             switch (SourceVariable.Type)
             {
-                case FormulaVariableTypes.Standard:
+                case FormulaVariableTypes.StandardFormulaVariable:
                     UpdateSourceElements((StandardFormulaVariable)SourceVariable, OldElement, NewElement);
                     break;
             }
@@ -1573,7 +1573,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
         {
             switch (SourceRadiusComponent.RadiusComponentType)
             {
-                case RadiusComponentTypes.CenterPointRadiusStartEnd:
+                case RadiusComponentTypes.CenterPointRadiusStartEndRadiusComponent:
                     UpdateSourceElements((CenterPointRadiusStartEndRadiusComponentRadiusComponent)SourceRadiusComponent, OldElement, NewElement);
                     break;
             }
@@ -1730,7 +1730,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
                     break;
                 case TELDATORElementTypes.Value:
                     switch (((AValue)SourceElement).Type) {
-                        case ValueTypes.Static:
+                        case ValueTypes.StaticValue:
                             // Static values suggest four named angles. The two strings name the
                             // KeyValuePair members Key and Value. Worked values: Right 0, Up π/2 ≈
                             // 1.5708, Left π ≈ 3.1416, Down π + π/2 ≈ 4.7124.
@@ -1746,7 +1746,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
                         case ValueTypes.NewInstance:
                             RetVal.EntryFields.Add(new EntryFieldControl("ValueType", ((NewInstanceValue)SourceElement).ValueType, ComboBoxStyle.DropDown, "", "", CoreRoutines.GetAllStandardTypeNames()));
                             break;
-                        case ValueTypes.Set:
+                        case ValueTypes.SetValue:
                             RetVal.EntryFields.Add(new EntryFieldControl("ValueType", ((SetValue)SourceElement).ValueType, ComboBoxStyle.DropDown, "", "", CoreRoutines.GetAllStandardTypeNames()));
                             break;
                         case ValueTypes.Formula:
@@ -1799,7 +1799,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
                         case ComponentTypes.RadiusComponent:
 
                             switch (((ARadiusComponent)SourceElement).RadiusComponentType) {
-                                case RadiusComponentTypes.CenterPointRadiusStartEnd:
+                                case RadiusComponentTypes.CenterPointRadiusStartEndRadiusComponent:
 
                                     RetVal.EntryFieldGroups.Add(GenerateEntryGroup(((CenterPointRadiusStartEndRadiusComponentRadiusComponent)SourceElement).CenterPoint, "Center Point"));
                                     RetVal.EntryFieldGroups.Add(GenerateEntryGroup(((CenterPointRadiusStartEndRadiusComponentRadiusComponent)SourceElement).Radius, "Radius"));
@@ -1807,16 +1807,16 @@ namespace ZALDETIA.TELDATORDesigner.Controls
                                     RetVal.EntryFieldGroups.Add(GenerateEntryGroup(((CenterPointRadiusStartEndRadiusComponentRadiusComponent)SourceElement).EndAngle, "End Angle"));
 
                                     break;
-                                case RadiusComponentTypes.LastPointRadiusStartAngleEndAngle:
+                                case RadiusComponentTypes.LastPointRadiusStartAngleEndAngleRadiusComponent:
                                     RetVal.EntryFieldGroups.Add(GenerateEntryGroup(((LastPointRadiusStartAngleEndAngleRadiusComponent)SourceElement).Radius, "Radius"));
                                     RetVal.EntryFieldGroups.Add(GenerateEntryGroup(((LastPointRadiusStartAngleEndAngleRadiusComponent)SourceElement).StartAngle, "Start Angle"));
                                     RetVal.EntryFieldGroups.Add(GenerateEntryGroup(((LastPointRadiusStartAngleEndAngleRadiusComponent)SourceElement).EndAngle, "End Angle"));
                                     break;
-                                case RadiusComponentTypes.LastPointRadiusEndPoint:
+                                case RadiusComponentTypes.LastPointRadiusEndPointRadiusComponent:
                                     RetVal.EntryFieldGroups.Add(GenerateEntryGroup(((LastPointRadiusEndPointRadiusComponent)SourceElement).Radius, "Radius"));
                                     RetVal.EntryFieldGroups.Add(GenerateEntryGroup(((LastPointRadiusEndPointRadiusComponent)SourceElement).EndPoint, "End Point"));
                                     break;
-                                case RadiusComponentTypes.StartPointRadiusEndPoint:
+                                case RadiusComponentTypes.StartPointRadiusEndPointRadiusComponent:
                                     RetVal.EntryFieldGroups.Add(GenerateEntryGroup(((StartPointRadiusEndPointRadiusComponent)SourceElement).StartPoint, "Start Point"));
                                     RetVal.EntryFieldGroups.Add(GenerateEntryGroup(((StartPointRadiusEndPointRadiusComponent)SourceElement).Radius, "Radius"));
                                     RetVal.EntryFieldGroups.Add(GenerateEntryGroup(((StartPointRadiusEndPointRadiusComponent)SourceElement).EndPoint, "End Point"));
@@ -1834,7 +1834,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls
                     RetVal.EntryFields.Add(new EntryFieldControl("ID", ((AConnectionPoint)SourceElement).ID, ComboBoxStyle.Simple, "", ""));
                     
                     switch(((AConnectionPoint)SourceElement).Type) {
-                        case ConnectionPointTypes.Anchor:
+                        case ConnectionPointTypes.AnchorConnectionPoint:
                             RetVal.EntryFields.Add(new EntryFieldControl("ModelType", ((AnchorConnectionPoint)SourceElement).ModelType, ComboBoxStyle.Simple, "", ""));
                             RetVal.EntryFields.Add(new EntryFieldControl("ConnectionPointID", ((AnchorConnectionPoint)SourceElement).ConnectionPointID, ComboBoxStyle.Simple, "", ""));
                             break;

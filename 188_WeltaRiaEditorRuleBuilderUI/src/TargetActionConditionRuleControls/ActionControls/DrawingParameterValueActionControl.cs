@@ -162,7 +162,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                     if (this.SourceParameter != null)
                     {
                         //See if the value needs to be numeric
-                        if (this.SourceParameter.ValueType == ParametricParameterValueTypes.Float)
+                        if (this.SourceParameter.ValueType == ParametricParameterValueTypes.NumericValue)
                         {
                             //Make sure the value is a number
                             if (Double.TryParse(this.tbxStandardValue.Text, out dValue) == false)
@@ -210,13 +210,13 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             switch (SourceRule.Action)
             {
                 // Any other action leaves all three radios as they were.
-                case SRActions.DrawingParameterSetValue:
+                case SRActions.Set:
                     this.radSetValue.Checked = true;
                     break;
-                case SRActions.DrawingParameterIncreaseValue:
+                case SRActions.PlusEquals:
                     this.radIncreaseValue.Checked = true;
                     break;
-                case SRActions.DrawingParameterMultiplyValue:
+                case SRActions.TimesEquals:
                     this.radMultiplyValue.Checked = true;
                     break;
             }
@@ -227,7 +227,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                 //Determine what kind of value the source parameter will have
                 switch (this.SourceParameter.ValueType)
                 {
-                    case ParametricParameterValueTypes.String:
+                    case ParametricParameterValueTypes.StringValue:
                         //Set the standard value options.
                         this.radStandardValue.Checked = true;
                         // The cast assumes the rule is a SetParameterValueDrawingRule and throws
@@ -236,7 +236,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                         this.tbxStandardValue.Text = ((SetParameterValueDrawingRule)SourceRule).StringValue;
 
                         break;
-                    case ParametricParameterValueTypes.Float:
+                    case ParametricParameterValueTypes.NumericValue:
                         //Set the standard value options
                         this.radStandardValue.Checked = true;
                         // The float is shown with the current culture's ToString, the same culture
@@ -272,11 +272,11 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
 
             //Setup the source rule's action
             if (this.radSetValue.Checked == true)
-                SourceRule.Action = SRActions.DrawingParameterSetValue;
+                SourceRule.Action = SRActions.Set;
             else if (this.radIncreaseValue.Checked == true)
-                SourceRule.Action = SRActions.DrawingParameterIncreaseValue;
+                SourceRule.Action = SRActions.PlusEquals;
             else if (this.radMultiplyValue.Checked == true)
-                SourceRule.Action = SRActions.DrawingParameterMultiplyValue;
+                SourceRule.Action = SRActions.TimesEquals;
             else
             {
                 // The rule's previous action stays in place when no radio is checked.
@@ -292,12 +292,12 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                 {
                     // Rounding settings are never written to the rule here; only the action and
                     // the standard value are saved.
-                    case ParametricParameterValueTypes.String:
+                    case ParametricParameterValueTypes.StringValue:
                         //See if there will be a value lookup
                         ((SetParameterValueDrawingRule)SourceRule).StringValue = this.tbxStandardValue.Text;
 
                         break;
-                    case ParametricParameterValueTypes.Float:
+                    case ParametricParameterValueTypes.NumericValue:
                         //See if there will be a value lookup
                         ((SetParameterValueDrawingRule)SourceRule).FloatValue = double.Parse(this.tbxStandardValue.Text);
 
@@ -329,7 +329,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                 // Value types other than String and Float leave the option visibility unchanged.
                 switch (this.SourceParameter.ValueType)
                 {
-                    case ParametricParameterValueTypes.String:
+                    case ParametricParameterValueTypes.StringValue:
                         //Set the "Set..." option
                         this.radSetValue.Visible = true;
 
@@ -344,7 +344,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                         this.pnlRoundingOptions.Visible = false;
 
                         break;
-                    case ParametricParameterValueTypes.Float:
+                    case ParametricParameterValueTypes.NumericValue:
                         //Set the "Set...", "Increase...", and "Multiply..." options
                         this.radSetValue.Visible = true;
                         this.radIncreaseValue.Visible = true;
