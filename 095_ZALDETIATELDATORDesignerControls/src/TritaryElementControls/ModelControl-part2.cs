@@ -79,7 +79,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
             this.panel1 = new System.Windows.Forms.Panel();
             this.tbxID = new System.Windows.Forms.TextBox();
             this.label1 = new System.Windows.Forms.Label();
-            this.oPropertyList = new ZALDETIA.TELDATORDesigner.Controls.PropertyListControl();
+            this.oPropertyList = new ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls.PropertyListControl();
             this.oComponentRenderer = new TELDATORRenderControl.ComponentRenderControl();
             this.oAnchorPointList = new ZALDETIA.TELDATORDesigner.Controls.ConnectionPointListControl();
             this.oConnectionPointList = new ZALDETIA.TELDATORDesigner.Controls.ConnectionPointListControl();
@@ -671,7 +671,7 @@ namespace ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls
             this.oPropertyList.Name = "oPropertyList";
             this.oPropertyList.Size = new System.Drawing.Size(146, 227);
             this.oPropertyList.TabIndex = 0;
-            this.oPropertyList.PropertyValueChanged += new ZALDETIA.TELDATORDesigner.Controls.PropertyListControl.PropertyValueChangedHandler(this.oPropertyList_PropertyValueChanged);
+            this.oPropertyList.PropertyValueChanged += new ZALDETIA.TELDATORDesigner.Controls.TritaryElementControls.PropertyListControl.PropertyValueChangedHandler(this.oPropertyList_PropertyValueChanged);
             // 
             // oComponentRenderer
             // 
