@@ -58,14 +58,17 @@ namespace AutoloaderServices
                         oFile.Write(s_oChunks[lKey], 0, s_oChunks[lKey].Length);
                 }
                 return new object[] { "Success", "key", lKey }; });
-            // The PK versions the server offers for a configurator: those of pkversions.xml (an ArrayOfPKVersionInfo).
             // The versions of the server's applications (a serialized FENMEROApplicationVersions): its release's version files.
             Handlers.Add("GetApplicationVersion", a => {
                 FENMEROApplicationVersions oVersions = new FENMEROApplicationVersions();
                 foreach (string sFile in new[] { "FENMERO_App.ver", "FENMERO_CustomApp.ver" })
-                    if (FirstLine(ReleaseFile(sFile)) != null)
-                        oVersions.Add(new FENMEROApplicationVersion { Name = sFile, Version = FirstLine(ReleaseFile(sFile)) });
+                {
+                    string sVersion = FirstLine(ReleaseFile(sFile));
+                    if (sVersion != null)
+                        oVersions.Add(new FENMEROApplicationVersion { Name = sFile, Version = sVersion });
+                }
                 return new object[] { oVersions.Count == 0 ? "" : XmlPropertySerialization.GetSerialization(oVersions) }; });
+            // The PK versions the server offers for a configurator: those of pkversions.xml (an ArrayOfPKVersionInfo).
             Handlers.Add("GetServerPKInfo", a => new object[] { "Success", "sXML", Compressed(new XElement("ArrayOfPKVersionInfo",
                 XElement.Parse(ServerData("pkversions.xml", "<ArrayOfPKVersionInfo />")).Elements()
                     .Where(v => new Guid((string)v.Element("ConfiguratorID")) == new Guid(a["ConfiguratorID"]))).ToString()) });
