@@ -15,7 +15,7 @@ namespace WeltaRia.BusinessLogic
     /// configured window group, searches the brands for matching products, and compares a
     /// configuration with its assessment.
     /// </summary>
-    public static class BusinessLogicNomenclature
+    public static partial class BusinessLogicNomenclature
     {
         #region Questions and answers of a window group
 
@@ -160,6 +160,37 @@ namespace WeltaRia.BusinessLogic
             return IsQuestionOfClass(question, assessmentWindowGroup, NomenclatureQuestionClass.QuestionsToApply);
         }
 
+        /// <summary>
+        /// Turns the product selection section into the nomenclature questions: the brand filter
+        /// question (every product selection brand that is not a nomenclature brand, with the
+        /// filter's brand as its answer, none for all brands) and then the nomenclature group's own
+        /// question sections.
+        /// </summary>
+        public static void ChangeProductSelectionToNomenclature(QuestionSectionInformation productSelectionSection, AWindowGroup nomenclatureWindowGroup,
+            NumericDisplayParameters numericDisplayParameters, Dictionary<Guid, Dictionary<Guid, Guid>> windowSetDimensionCache, MultiBrandDataAccess allDataAccess,
+            AnswerTag brandIDFilterAnswer)
+        {
+            productSelectionSection.SubQuestions = new List<QuestionInformation>();
+            productSelectionSection.SubSections = new List<QuestionSectionInformation>();
+
+            QuestionInformation brandFilter = new QuestionInformation();
+            brandFilter.QuestionClass = QuestionClass.NonemclatureBrandFilter;
+            brandFilter.QuestionText = Resources.Strings.Brand;
+            brandFilter.BrandID = nomenclatureWindowGroup.DataAccess.CurrentBrandID;
+            brandFilter.StopType = StopTypeEnum.Continue;
+            brandFilter.NomenclatureAnswerBrandIDs.AddRange(allDataAccess.ProductSelectionBrands.Where(x => !x.IsNomenclatureBrand).Select(x => x.CurrentBrandID));
+            brandFilter.AnswerBrandID = brandIDFilterAnswer == null ? null : brandIDFilterAnswer.BrandID;
+            brandFilter.AnswerText = brandIDFilterAnswer == null ? string.Empty : brandIDFilterAnswer.AnswerText;
+            productSelectionSection.AddSubQuestion(brandFilter);
+
+            foreach (QuestionSectionInformation section in BusinessLogicQandA.GetQuestionSectionsForWindowGroup(nomenclatureWindowGroup, numericDisplayParameters, false, false,
+                new Dictionary<int, Guid>(), new Dictionary<Guid, Dictionary<int, Guid>>(), windowSetDimensionCache, new List<Guid>(), new Dictionary<int, Guid>(),
+                new Dictionary<int, Guid>(), new Dictionary<Guid, Dictionary<Guid, Guid>>(), new Dictionary<Guid, Dictionary<Guid, Guid>>()))
+            {
+                productSelectionSection.AddSubSection(section);
+            }
+        }
+
         #endregion
 
         #region Versions and mapping rules
@@ -252,15 +283,21 @@ namespace WeltaRia.BusinessLogic
         /// windowset the rule covers that asks that question, unless the question is locked (or,
         /// with onlyUnansweredQuestions, already answered). Layout answers a windowset does not have
         /// are listed in updateLayoutQuestions; with applyDimensions the nomenclature dimensions are
-        /// copied onto dimensions of the same kind. Answers no rule could apply come back in
-        /// failedAnswers, dimensions that could not be set in failedDimensions.
+        /// copied onto dimensions of the same kind (also when the answers applied are imported ones:
+        /// typed text or dimensions). Only the windowset at windowsetIndex is changed when one is
+        /// given. Answers no rule could apply come back in failedAnswers (with
+        /// failAnswersWithoutRules, also those no rule maps for the configured windowsets),
+        /// dimensions that could not be set in failedDimensions.
         /// </summary>
         public static void ApplyNomenclature(AWindowGroup nomenclatureWindowGroup, AWindowGroup configuredWindowGroup, bool onlyUnansweredQuestions,
             out QAPairList failedAnswers, out DimensionList failedDimensions, out LimitationList limitations, ref UpdateLayoutQuestionList updateLayoutQuestions,
             bool applyDimensions, Dictionary<QAPair, NomenclatureMappingRuleList> selectedAnswersToRules = null, IAppDataAccess dataAccess = null,
-            NomenclatureRoles role = NomenclatureRoles.None, QAPairList onlyThesePairs = null)
+            NomenclatureRoles role = NomenclatureRoles.None, QAPairList onlyThesePairs = null, bool hasImportedAnswers = false, int? windowsetIndex = null,
+            bool failAnswersWithoutRules = false)
         {
             failedAnswers = new QAPairList();
+            List<AWindowset> windowsets = windowsetIndex == null ? configuredWindowGroup.WindowSets.Cast<AWindowset>().ToList()
+                : new List<AWindowset> { configuredWindowGroup.WindowSets[windowsetIndex.Value] };
             failedDimensions = new DimensionList();
             limitations = new LimitationList();
 
@@ -277,7 +314,7 @@ namespace WeltaRia.BusinessLogic
                 {
                     bool applied = false;
                     bool anyRule = false;
-                    foreach (AWindowset windowset in configuredWindowGroup.WindowSets)
+                    foreach (AWindowset windowset in windowsets)
                     {
                         WindowList windows = AllWindowsAndSubunits(windowset);
                         foreach (NomenclatureMappingRule rule in pair.Value.GetRulesForWindowSet(windowset.WSID, windowset.SeriesID))
@@ -288,20 +325,20 @@ namespace WeltaRia.BusinessLogic
                             applied |= CollectLayoutAnswers(rule, windowset, ref updateLayoutQuestions);
                         }
                     }
-                    if (anyRule && !applied)
+                    if ((anyRule || failAnswersWithoutRules) && !applied)
                     {
                         failedAnswers.Add(pair.Key);
                     }
                 }
             }
 
-            if (applyDimensions && nomenclatureWindowGroup.WindowSets.Count > 0)
+            if ((applyDimensions || hasImportedAnswers) && nomenclatureWindowGroup.WindowSets.Count > 0)
             {
                 foreach (Dimension source in nomenclatureWindowGroup.WindowSets[0].Dimensions)
                 {
                     if (source.Value <= 0) continue;
                     bool set = false;
-                    foreach (AWindowset windowset in configuredWindowGroup.WindowSets)
+                    foreach (AWindowset windowset in windowsets)
                     {
                         Dimension target = windowset.Dimensions.FindByType(source.MeasurementKind);
                         if (target != null && !target.Locked)
@@ -656,6 +693,25 @@ namespace WeltaRia.BusinessLogic
             }
         }
 
+        /// <summary>
+        /// Maps the configuration back onto its nomenclature group, as it stands after a change;
+        /// true when that changed a nomenclature answer (the product matches found for it are then
+        /// stale).
+        /// </summary>
+        public static bool UpdateNomenclatureAnswers(AWindowGroup configuration, AWindowGroup nomenclatureWindowGroup, AddFormBusinessLogic addFormBusinessLogic)
+        {
+            int nomenclatureVersion, nomenclatureWSID;
+            GetNomenclatureVersionAndWSIDForReverseMapping(configuration, nomenclatureWindowGroup, 0, NomenclatureRoles.None, out nomenclatureVersion, out nomenclatureWSID);
+            if (nomenclatureVersion <= 0)
+            {
+                return false;
+            }
+            HashSet<Tuple<Guid, Guid>> before = new HashSet<Tuple<Guid, Guid>>(GetAnsweredPairs(nomenclatureWindowGroup).Select(x => Tuple.Create(x.QuestionID, x.AnswerID)));
+            Dictionary<string, string[]> unmappedInputs;
+            UpdateSpecificNomenclatureVersionWindowGroup(configuration, nomenclatureWindowGroup, null, nomenclatureWSID, nomenclatureVersion, false, out unmappedInputs, NomenclatureRoles.None);
+            return !before.SetEquals(GetAnsweredPairs(nomenclatureWindowGroup).Select(x => Tuple.Create(x.QuestionID, x.AnswerID)));
+        }
+
         #endregion
 
         #region Product search
@@ -710,6 +766,121 @@ namespace WeltaRia.BusinessLogic
                     clonedDataAccess.Add(result.BrandID, (IAppDataAccess)dataAccess.Clone());
                 }
             }
+        }
+
+        /// <summary>
+        /// Converts a search result into a configured group on the result's brand: its product,
+        /// with the nomenclature group's answers (and, when the search needs them, its dimensions)
+        /// applied, and the feature searched for (an answer backend name) set. Null when the
+        /// product is gone, the worker is cancelled, a dimension could not be set, the feature is
+        /// not offered or the group has a hard stop (listed in limitations).
+        /// </summary>
+        public static AWindowGroup ValidateNomenclatureSearchResult(NomenclatureSearchResult result, AWindowGroup nomenclatureWindowGroup, IAppDataAccess dataAccess,
+            ConfiguratorAppObject configAppObject, System.ComponentModel.BackgroundWorker worker, string featureSearchBackendName,
+            GetNomenclatureSearchSettingsParams searchSettings, out QAPairList unmappedAnswers, out DimensionList unmappedDimensions, out LimitationList limitations,
+            out bool displayedInPML)
+        {
+            unmappedAnswers = null;
+            unmappedDimensions = null;
+            limitations = new LimitationList();
+            // The caller sets it once it shows the result in the product match list.
+            displayedInPML = false;
+
+            AWindowset windowset = (AWindowset)dataAccess.GetWindowSet(result.WindowSetID);
+            if (windowset == null || (worker != null && worker.CancellationPending))
+            {
+                return null;
+            }
+            AWindowGroup configured = AddFormBusinessLogic.GetNewWindowGroupFromExistingGroup(dataAccess, nomenclatureWindowGroup);
+            configured.WindowSets.Add(windowset);
+            windowset.ApplyLayoutChangesWrap();
+            windowset.FillWindowsWrap();
+
+            UpdateLayoutQuestionList updateLayoutQuestions = null;
+            ApplyNomenclature(nomenclatureWindowGroup, configured, false, out unmappedAnswers, out unmappedDimensions, out limitations, ref updateLayoutQuestions,
+                searchSettings.DimensionsRequiredForSearch, null, dataAccess, NomenclatureRoles.ProductMatchSearch);
+            if (unmappedDimensions.Count > 0)
+            {
+                return null;
+            }
+
+            if (!string.IsNullOrEmpty(featureSearchBackendName))
+            {
+                bool offered = false;
+                Applicator applicator = new Applicator(configured);
+                foreach (var item in EnumerateWindowQuestions(configured))
+                {
+                    Answer feature = item.Item3.Answers.Cast<Answer>().FirstOrDefault(x => x.BackendName == featureSearchBackendName);
+                    if (feature != null)
+                    {
+                        offered |= applicator.ApplyQuestionToWindow(item.Item2, item.Item3, feature.ID, item.Item1, AnsweredBy.Application);
+                    }
+                }
+                if (!offered)
+                {
+                    return null;
+                }
+            }
+
+            BusinessLogicQandA.RunUpdateTheWorld(configured, false, false, false, false);
+            foreach (Limitations limitation in configured.CalcAllLimitations(false))
+            {
+                if (limitation.IsHardStop)
+                {
+                    limitations.Add(limitation);
+                }
+            }
+            return limitations.Count > 0 ? null : configured;
+        }
+
+        /// <summary>How the product match list shows the result's price, as the brand's library gives it.</summary>
+        public static ProductMatchDisplayProperties GetProductMatchDisplayProperties(AWindowGroup convertedResult, IAppDataAccess dataAccess, int windowSetID)
+        {
+            ProductMatchDisplayProperties properties = new ProductMatchDisplayProperties();
+            GetProductMatchDisplayPropertiesParams parameters = new GetProductMatchDisplayPropertiesParams(convertedResult, properties);
+            parameters.WSID = windowSetID;
+            ((MIREVELLibrary)dataAccess.GetLibrary()).GetProductMatchDisplayProperties(parameters);
+            return properties;
+        }
+
+        /// <summary>
+        /// Builds the configuration for an assessment by itself: the first product found for the
+        /// assessment's answers that converts, with its preferences, the assessment applied and
+        /// every question left unanswered given its first answer. Null when no product converts.
+        /// </summary>
+        public static AWindowGroup PerformAutoBuild(clsLineItemMaster lineItemMaster, AWindowGroup assessmentWindowGroup, MultiBrandDataAccess allDataAccess,
+            bool screensRequired, NumericDisplayParameters numericDisplayParameters, bool specialOrderUnitByDefault, ConfiguratorAppObject configAppObject)
+        {
+            if (assessmentWindowGroup == null || assessmentWindowGroup.WindowSets.Count == 0)
+            {
+                return null;
+            }
+            GetNomenclatureSearchSettingsParams searchSettings = new GetNomenclatureSearchSettingsParams(assessmentWindowGroup.WindowSets[0]);
+            assessmentWindowGroup.LibraryObject.GetNomenclatureSearchSettings(searchSettings);
+
+            foreach (NomenclatureSearchResult result in GetNomenclatureSearchResults(allDataAccess, assessmentWindowGroup, -1, false, NomenclatureRoles.Assessment))
+            {
+                IAppDataAccess dataAccess;
+                QAPairList unmappedAnswers;
+                DimensionList unmappedDimensions;
+                LimitationList limitations;
+                bool displayed;
+                AWindowGroup configured = allDataAccess.All.TryGetValue(result.BrandID, out dataAccess)
+                    ? ValidateNomenclatureSearchResult(result, assessmentWindowGroup, dataAccess, configAppObject, null, null, searchSettings,
+                        out unmappedAnswers, out unmappedDimensions, out limitations, out displayed)
+                    : null;
+                if (configured == null)
+                {
+                    continue;
+                }
+                configured.ScreensRequired = screensRequired;
+                int windowPreferencesUsed = 0, grillePreferencesUsed = 0;
+                BusinessLogicDEC.BetweenInitialProductSelectionAndDEC(configured, assessmentWindowGroup, out limitations, specialOrderUnitByDefault,
+                    ref windowPreferencesUsed, ref grillePreferencesUsed, NomenclatureRoles.Assessment, null, null);
+                BusinessLogicQandA.AnswerUnansweredQuestions(configured, numericDisplayParameters, allDataAccess, configAppObject, AnsweredBy.Application, null);
+                return configured;
+            }
+            return null;
         }
 
         /// <summary>The product selection brands' IDs in a random order (a fresh order each call).</summary>

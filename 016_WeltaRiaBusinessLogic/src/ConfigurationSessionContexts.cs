@@ -75,6 +75,29 @@ namespace WeltaRia.BusinessLogic
         UsingXPress = 42,
         WrappingConfigurator = 43,
         // 193's room editor: it opens a wall's window group, built with the room, for editing, as its other DEC forms do (Edit).
-        QuotingProducts = EditLine
+        QuotingProducts = EditLine,
+        // Named by 059's window and door configurator (appended).
+        ConfigureLines = NewLine,
+        ConfigureLinesFromAssessment = BuildFromAssessment,
+        EditLines = EditLine,
+        // Named by 132's steps configurator (appended).
+        Add = NewLine,
+        AddNewLine = NewLine,
+        Create = NewLine,
+        Initial = NewLine,
+        Edit = EditLine,
+        EditQuote = QuoteLineEdit,
+        Mull = MullUnit,
+        SubconfigWrapping = Wrapping,
+        AddOrderOptions = 44,
+        Assessment = 45,
+        Create_NonProd_FromAssessment = 46,
+        EditOrderOptions = 47,
+        EditProductSelectionChangeWorkflowOnly = 48,
+        EditProductSelectionMergeWorkflowOnly = 49,
+        EditProductSelectionWithPostMergeChanges = 50,
+        Handrail = 51,
+        MasterDetail = 52,
+        SideBySide = 53
     }
 }

@@ -44,6 +44,21 @@ namespace WeltaRia.BusinessLogic
         ProductSelectionOver = 32,
         SingleMullCreated = 33,
         UnitConfigurator = 34,
-        WindowLevelAssessment = 35
+        WindowLevelAssessment = 35,
+        // Named by 132's steps configurator (appended).
+        DisplayingQandAForProductSelection = ProductSelection,
+        ChangeWorkflowProductSelection = ProductSelectionForChange,
+        Subconfigurator = UnitConfigurator,
+        DisplayingQandAWithUnitDrawing = DEC,
+        Configuration = ConfigurationMode,
+        AddMullion = 36,
+        DefaultAnswers = 37,
+        DisplayPriceInformation = 38,
+        DisplayProduct = 39,
+        DisplayQuestionsOverWholeWindow = 40,
+        DisplayingQandAForMulling = 41,
+        DisplayingQandAForSpecifyingUnits = 42,
+        UnitComplete = 43,
+        ViewConfiguration = 44
     }
 }

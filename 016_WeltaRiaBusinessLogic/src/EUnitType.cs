@@ -18,6 +18,13 @@ namespace WeltaRia.BusinessLogic
         // Named by the configurator's screens (132).
         FloorStand = 5,
         System = 6,
-        This = 7
+        This = 7,
+        // Named by 059's window and door configurator (appended).
+        AssessmentItem = 8,
+        None = 9,
+        StandardUnit = Standard,
+        Structural = 10,
+        // Named by 132's steps configurator (appended).
+        DEC = 11
     }
 }

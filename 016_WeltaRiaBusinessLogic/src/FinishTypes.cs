@@ -24,6 +24,14 @@ namespace WeltaRia.BusinessLogic
         CopyConfiguration = 5,
         FinishAndProcess = 6,
         New = 7,
-        Next = 8
+        Next = 8,
+        // Named by 059's window and door configurator (appended).
+        ValidateBOM = 9,
+        // Named by 132's steps configurator (appended).
+        FinishAndCopyLine = FinishAndCopy,
+        FinishAndNewLine = FinishAndNew,
+        Normal = FinishAndExit,
+        CancelModifications = 10,
+        FinishAndSaveProject = 11
     }
 }

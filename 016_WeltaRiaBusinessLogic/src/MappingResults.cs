@@ -16,6 +16,8 @@ namespace WeltaRia.BusinessLogic
         /// <summary>
         /// Both field names and values were mapped.
         /// </summary>
-        NameAndValueMapped
+        NameAndValueMapped,
+        // Named by 059's window and door configurator (appended).
+        Success = 3
     }
 }

@@ -23,6 +23,15 @@ namespace WeltaRia.BusinessLogic
         Mulling = AddUnit,
         UnitRemoval = RemoveUnit,
         MullingCombinedWithCopy = AddCopyOfUnit,
-        MullingCombinedWithCopyPartialSelection = AddCopyOfPartialUnit
+        MullingCombinedWithCopyPartialSelection = AddCopyOfPartialUnit,
+        // Named by 132's steps configurator (appended).
+        CopyWindowAndMull = TryCopyWindowAndSingleMull,
+        Clear = 10,
+        CopyWindowSetAndMull = 11,
+        GroupAll = 12,
+        GroupSelected = 13,
+        MonsterMull = 14,
+        UngroupAll = 15,
+        UngroupSelectedWindows = 16
     }
 }

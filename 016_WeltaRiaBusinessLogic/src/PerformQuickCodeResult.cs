@@ -14,9 +14,12 @@ namespace WeltaRia.BusinessLogic
         // 165's product selection form's names: an invalid code, and a normal code that asks its layout questions.
         INVALID_CODE = InvalidQuickCode,
         REQUIRES_QUESTIONS = NormalQuickCode,
-        // Named by the configurator's screens (132).
-        InvalidCode = 3,
-        LayoutQuestion = 4,
-        Success = 5
+        // Named by the configurator's screens (132): the same results (PerformQuickCode returns no others).
+        InvalidCode = InvalidQuickCode,
+        LayoutQuestion = NormalQuickCode,
+        Success = OK,
+        // Named by 132's steps configurator (appended).
+        NeedAdditionalInformation = 6,
+        UnitInvalidated = 7
     }
 }

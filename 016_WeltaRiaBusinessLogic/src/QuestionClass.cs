@@ -190,7 +190,7 @@ namespace WeltaRia.BusinessLogic
         LayoutSizeRestrictions = 961,
         LegacyGrille = 962,
         MyFavorites = 963,
-        NomenclatureBrand = 964,
+        NomenclatureBrand = NonemclatureBrandFilter,
         NotSpecified = 965,
         OtherWindowDefinitionWrapping = 966,
         ProductSelection = 967,
@@ -214,6 +214,21 @@ namespace WeltaRia.BusinessLogic
         MullWidth = 984,
         MullHeight = 985,
         CommentRoom = RoomComment,
-        SpecialOrder = IsSpecialOrder
+        SpecialOrder = IsSpecialOrder,
+        // Named by 132's steps configurator (appended).
+        ProductSelectionQuestion = ProductSelection,
+        FavoritesQuestion = MyFavorites,
+        HDimension = WidthInput,
+        VDimension = HeightInput,
+        SetFavoritesForProductsQuestion = 986,
+        WindowGroupMenuQuestion = 987,
+        WidthPositionQuestion = 988,
+        HeightMullIncrementQuestion = 989,
+        WidthMullIncrementQuestion = 990,
+        HeightMullSizerWrappingGrilleQuestion = 991,
+        HeightMullSizerWrappingScreenAndGrilleQuestion = 992,
+        WidthMullSizerWrappingQuestion = 993,
+        // Named by 132's steps configurator (appended).
+        ModifyingProductSelect = 994
     }
 }

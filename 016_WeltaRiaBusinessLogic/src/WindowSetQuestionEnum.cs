@@ -53,6 +53,9 @@ namespace WeltaRia.BusinessLogic
         TTDirtyDimension = 36,
         TTDirtyDimDisplay = 37,
         ComponentDimensionDisplay = 38,
-        ComponentDimensionEntry = 39
+        ComponentDimensionEntry = 39,
+        // Named by 059's window and door configurator (appended).
+        DimensionTip = TipToTipDimension,
+        DisplayOnlyTip = TipToTipDisplayOnly
     }
 }

@@ -755,14 +755,14 @@ namespace WeltaRia.Data
         {
             string tableName, dimToAnswersName, primKeyName;
             string hoverTextTable;
-            if (DimType == TranslationTables.Dimensions)
+            if (DimType == TranslationTables.DimensionAnswers)
             {
                 tableName = "DimensionAnswers";
                 dimToAnswersName = "DimensionsToDimensionAnswers";
                 primKeyName = "WindowSetID";
                 hoverTextTable = "DimensionAnswersHoverData";
             }
-            else if (DimType == TranslationTables.AssessmentDimension)
+            else if (DimType == TranslationTables.WindowDimensionAnswers)
             {
                 tableName = "WindowDimensionAnswers";
                 dimToAnswersName = "WindowDimensionsToDimensionAnswers";
@@ -905,12 +905,12 @@ namespace WeltaRia.Data
                             {
                                 t = rdr[ii++];
 
-                                // Any type other than Dimensions here can only be
-                                // AssessmentDimension, because the window group type has no hover
+                                // Any type other than DimensionAnswers here can only be
+                                // WindowDimensionAnswers, because the window group type has no hover
                                 // table. A null hover text becomes an empty string before
                                 // translation.
                                 TranslationTables translationTable =
-                                    DimType == TranslationTables.Dimensions ?
+                                    DimType == TranslationTables.DimensionAnswers ?
                                         TranslationTables.DimensionAnswersHoverData : TranslationTables.WindowDimensionAnswersHoverData;
 
                                 newAnswer.HoverText = DataAccessStatic.Translate(t.ToString(), translationTable, newAnswer.ID.ToString(), "Text", EnableTranslator, Translator);

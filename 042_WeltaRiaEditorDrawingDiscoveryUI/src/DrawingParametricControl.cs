@@ -30,7 +30,7 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
                 this.oParameterRules.Dispose();
                 this.oParameterRules = null;
 
-                UCPPRuleView oRuleView = new UCPPRuleView(ZALDETIARuleViewTypes.ParametricParameterRules, TemplatesLogicCore.CoreSettings.CurrentSystemSettings.ParadigmPlusConnectionString);
+                UCPPRuleView oRuleView = new UCPPRuleView(ZALDETIARuleViewTypes.DrawingParametrics, TemplatesLogicCore.CoreSettings.CurrentSystemSettings.ParadigmPlusConnectionString);
                 oRulesElementHost.Dock = DockStyle.Fill;
                 oRulesElementHost.Location = new System.Drawing.Point(0, 13);
                 // OnDataContextChanged finds the hosted view by this name, so the two strings must
@@ -48,7 +48,7 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
             {
                 // Only the classic listing needs its rule type registered here; the hosted view
                 // gets its type in its constructor.
-                this.oParameterRules.AvailableRuleTypes.Add(new KeyValuePair<string, SimpleRuleTypes>("Parameter Value Rules", SimpleRuleTypes.DrawingParameter));
+                this.oParameterRules.AvailableRuleTypes.Add(new KeyValuePair<string, SimpleRuleTypes>("Parameter Value Rules", SimpleRuleTypes.SetDrawingParameterValue));
             }
         }
 

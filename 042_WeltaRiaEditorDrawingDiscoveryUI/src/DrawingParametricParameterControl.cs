@@ -14,7 +14,7 @@ namespace WeltaRiaEditor.DrawingDiscovery.UI
         {
             this.InitializeComponent();
 
-            this.oRuleListing.AvailableRuleTypes.Add(new KeyValuePair<string, SimpleRuleTypes>("Parameter Value", SimpleRuleTypes.DrawingParameter));
+            this.oRuleListing.AvailableRuleTypes.Add(new KeyValuePair<string, SimpleRuleTypes>("Parameter Value", SimpleRuleTypes.SetDrawingParameterValue));
         }
 
         protected override void OnDataContextChanged()

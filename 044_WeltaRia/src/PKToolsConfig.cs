@@ -14,7 +14,9 @@ namespace WeltaRia
     {
         #region Fields
 
-        public enum PKTools { NotSet = 0, TestHarness = 1, Editor = 2, BOMGenerator = 3, CreateLocal = 4 };
+        public enum PKTools { NotSet = 0, TestHarness = 1, Editor = 2, BOMGenerator = 3, CreateLocal = 4,
+            // Named by 073's unit test form (appended): it reads editor.config alone, as the Editor does.
+            MDC = 5 };
 
         bool m_LoadedPKToolsFile = false;
         PKTools m_eAppl;

@@ -257,11 +257,10 @@ Public Class ParametricParameter
         Unknown = -1
         StringValue = 0
         FloatValue = 1
-        ' Members the PK libraries name (appended).
-        [String] = 2
-        ' Members the PK libraries name (appended).
-        Float = 7
-        FloatType = 8
+        ' Members the PK libraries name (appended): the same value types under other names.
+        [String] = StringValue
+        Float = FloatValue
+        FloatType = FloatValue
     End Enum
 
 #Region "New and Value Type Handlers"

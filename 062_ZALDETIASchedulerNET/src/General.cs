@@ -83,7 +83,10 @@ namespace ZALDETIA.SchedulerNET
     {
         All,
         Planned,
-        Unplanned
+        Unplanned,
+        Both = All,
+        Assigned = Planned,
+        Unassigned = Unplanned
     }
 
     /// <summary>
@@ -220,7 +223,10 @@ namespace ZALDETIA.SchedulerNET
     {
         None,
         Prompt,
-        Force
+        Force,
+        // Named by 135's main control.
+        AskUser = Prompt,
+        AlwaysCompleteAll = Force
     }
 
     /// <summary>
@@ -361,7 +367,14 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>Here as well</summary>
         ShipmentCompletionReport,
         // Named by 199 (the item search prints item master labels).
-        ItemMasterLabel
+        ItemMasterLabel,
+        // Named by 135's release to WIP and its view report.
+        PackList = ShopFloorPaperwork,
+        LabelInterfaceProcedure = Labels,
+        MachinePaperwork,
+        SchedulerView,
+        // Named by 104's ship date communications.
+        ShipDateCommunication = ShipDateChangedCommunication
     }
 
 
@@ -389,7 +402,13 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>Here as well</summary>
         ReleaseMachineFilesBackground,
         /// <summary>Here as well</summary>
-        ReleasePaperworkBackground
+        ReleasePaperworkBackground,
+        // Named by 135's release to WIP (its timers).
+        SavingPaperwork = ReleaseShowForm,
+        ReleasingToWIP = ReleaseAll,
+        RunBinLogic = ReleaseBinning,
+        UpdateMachineIntegration = ReleaseMachineFiles,
+        SavingPaperFormat = ReleasePaperwork
     }
 
     /// <summary>What are the schedule views</summary>
@@ -411,7 +430,18 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>Here as well</summary>
         Assembly = 1,
         /// <summary>Here as well</summary>
-        ParentAssembly = 2
+        ParentAssembly = 2,
+        // Named by 135's main control: its assembly (production) and work order (master) schedules, the preventive
+        // maintenance schedules, and no schedule.
+        AssemblySchedule = Assembly,
+        Assemblies = Assembly,
+        ScheduleProduction = Assembly,
+        ScheduleType = Assembly,
+        WorkOrderSchedule = WorkOrder,
+        ScheduleMaster = WorkOrder,
+        PreventiveMaintenance = 3,
+        ScheduleNone = 4,
+        Empty_Master_Schedule = ScheduleNone
     }
 
     /// <summary>What is the status of a shipment</summary>
@@ -424,7 +454,14 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>Here as well</summary>
         Loaded = 2,
         /// <summary>Here as well</summary>
-        Shipped = 3
+        Shipped = 3,
+        /// <summary>Part of the shipment shipped (104's shipment completion moves back orders onto it).</summary>
+        PartialShipped = 4,
+        // Named by 104's shipment list: an open shipment is one not loaded yet, one loading is partially loaded, a
+        // closed one has shipped.
+        Open = NotLoaded,
+        Loading = PartiallyLoaded,
+        Closed = Shipped
     }
 
     /// <summary>
@@ -450,7 +487,11 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>
         /// Check the Shipment ShipDate
         /// </summary>
-        ShipmentShipDate = 1
+        ShipmentShipDate = 1,
+        // Named by 135's main control.
+        PlannedShipDate = WorkOrderPlanShipDate,
+        // Named by 104's shipping control: a smart shipment's ship date, checked as a shipment's.
+        SmartShipment = ShipmentShipDate
     }
 
     /// <summary>

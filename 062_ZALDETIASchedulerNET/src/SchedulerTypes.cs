@@ -54,9 +54,27 @@ namespace ZALDETIA.SchedulerNET
     {
     }
 
-    /// <summary>The customer a group of work orders belongs to; held by CustomerWorkOrders, no file reads its members.</summary>
+    /// <summary>The customer a group of work orders belongs to (held by CustomerWorkOrders): where 104's packing slips ship
+    /// them.</summary>
     public class CustomerInfo
     {
+        public int ShippingNumber { get; set; }
+        public string ShippingName { get; set; }
+        public string ShippingAddress1 { get; set; }
+        public string ShippingAddress2 { get; set; }
+        public string ShippingAddress3 { get; set; }
+        public string ShippingCity { get; set; }
+        public string ShippingState { get; set; }
+        public string ShippingZip { get; set; }
+        public string ShippingPhone { get; set; }
+        public string ShippingFax { get; set; }
+        public string ShippingIntegrationID { get; set; }
+        public string ShippingBranch { get; set; }
+        public string ShippingZone { get; set; }
+        public string ShippingZone2 { get; set; }
+        public string ShippingMethod { get; set; }
+        public string ShippingMethod2 { get; set; }
+        public string ShippingClientIntegrationID { get; set; }
     }
 
     // Lists of this part's data objects, and the window names, that the work order screens (218, and 189) name.

@@ -4,7 +4,6 @@ using System.Collections;
 using System.Data.OleDb;
 using System.Data.SqlClient;
 using ZALDETIA.CommonLibrary.Brands;
-using ZALDETIA.CommonLibrary.RemotePK;
 using ZALDETIA.CommonLibrary.TerminalServer;
 
 namespace WeltaRia
@@ -616,7 +615,7 @@ namespace WeltaRia
             else
                 connectionStringMainDB = PKMDBPath + "\\paradigmplus.mdb";
 
-            BrandList oBrands = BrandsHelper.GetBrands( connectionStringMainDB, radioRemote.Enabled, BrandStatus.Admin );
+            BrandList oBrands = BrandsHelper.GetBrands( connectionStringMainDB, radioRemote.Enabled, BrandStatus.Admin, false, null );
 
             cboBrands.Items.Clear();
             // The empty first item stands for "no brand". GetSelectedBrand then returns null and
@@ -665,7 +664,7 @@ namespace WeltaRia
 
         private void LoadConfig()
         {
-            AppConfig = new ParadigmPlusAppConfig();
+            AppConfig = new ParadigmPlusAppConfig( string.Empty );
         }
 
         private void radioLocal_CheckedChanged(object sender, System.EventArgs e)

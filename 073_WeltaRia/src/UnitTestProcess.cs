@@ -13,8 +13,6 @@ using System.Xml;
 
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.DataAccessInterface;
-using ZALDETIA.ParadigmConfiguratorInterface;
 
 namespace WeltaRia
 {
@@ -659,7 +657,7 @@ namespace WeltaRia
 				windowconfigurator.ShowPKErrorDialog = false;
                 // The configurator fills both sDefaultUnitConfig and UnitXML by ref for this WSID.
                 // LM is then reloaded from the filled configuration.
-                windowconfigurator.NewLineItemMasterFromWSID(ref sDefaultUnitConfig, WSID, NumberWide, ref UnitXML);
+                windowconfigurator.NewLineItemMasterFromWSID(ref sDefaultUnitConfig, WSID, NumberWide, ref UnitXML, new SelectUnitTestDimensionsParameters());
 
                 LM.LoadSerialization(sDefaultUnitConfig);
                 // Limits are read from the line items as first created, before grilles, random
@@ -774,7 +772,7 @@ namespace WeltaRia
                                 wg.CalcMullWindowGroups(false);
 
                                 ApplyStandard aStandard = new ApplyStandard();
-                                if (aStandard.ApplyStandardToWindowSet(ws, wg.DataAccess, standard)) 
+                                if (aStandard.ApplyStandardToWindowSet(ws, wg.DataAccess, standard, AnsweredBy.Standard)) 
                                 {
                                     wg.CalcMullWindowGroups(false);
                                 }
@@ -1021,7 +1019,7 @@ namespace WeltaRia
                                 wg.CalcMullWindowGroups(false);
 
                                 ApplyStandard aStandard = new ApplyStandard();
-                                if (aStandard.ApplyStandardToWindowSet(ws, wg.DataAccess, standard)) 
+                                if (aStandard.ApplyStandardToWindowSet(ws, wg.DataAccess, standard, AnsweredBy.Standard)) 
                                 {
                                     wg.CalcMullWindowGroups(false);
                                 }
@@ -1138,7 +1136,7 @@ namespace WeltaRia
 		{
 			WindowAndDoorConfigurator config = new WindowAndDoorConfigurator();
 			config.DebugMode = true;
-			config.RemoteMode = bRemote;
+			config.DataAccessMode = bRemote ? ConfiguratorDataAccessModes.Remote : ConfiguratorDataAccessModes.Local;
 			// Each configurator gets a new version GUID. A fresh configurator is built per unit,
 			// and per edit, so no state carries over between units.
 			config.CurrentVersion = Guid.NewGuid();

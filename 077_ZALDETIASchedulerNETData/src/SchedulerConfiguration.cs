@@ -49,5 +49,108 @@ namespace ZALDETIA.SchedulerNET
         // Read by 135 (the completion date change).
         /// <summary>Whether a completion date change checks that no assembly then starts on or after the plan ship date.</summary>
         public bool EnableChangeStartWarning { get; set; }
+        // Read by 189 (the work order manager).
+        /// <summary>Whether a work order's location is asked for when it is scanned complete (None: not asked).</summary>
+        public ZALDETIA.CommonLibrary.Scheduling.ShippingInfoTypes LocationRequirement { get; set; }
+        /// <summary>Whether inventory is relieved and allocated as work orders go through production.</summary>
+        public bool PerpetualInventory { get; set; }
+        /// <summary>Whether a changed plan ship date is queued to be sent to the customer.</summary>
+        public bool SendShipDateCommunication { get; set; }
+        // Read by 135 (the start date change).
+        /// <summary>The screen size the tracking charts are drawn for.</summary>
+        public int ResolutionHeight { get; set; }
+        public int ResolutionWidth { get; set; }
+        /// <summary>Whether the scheduler runs at a dealer (the tracking data access's dealer system).</summary>
+        public bool DealerSystem { get; set; }
+        /// <summary>The start date change's options offered, comma separated: 1 the current schedule(s), 2 with their child
+        /// assemblies, 3 all assemblies of the work order(s); the first is the default.</summary>
+        public string SchedulerChangeStartDateOptions { get; set; } = "1,2,3";
+        /// <summary>Whether start dates skip the work calendar's exclusion dates.</summary>
+        public bool UseWorkCalendar { get; set; }
+        // Read by 104 (the shipping screens' lists).
+        /// <summary>The back colour of every other row of the lists.</summary>
+        public System.Drawing.Color AlternateRowColor { get; set; }
+        /// <summary>The option a shipment's completion starts with for its unloaded work orders (104's WorkOrderCompleteShipment).</summary>
+        public int DefaultRadioButtonCompleteShipment { get; set; }
+        /// <summary>Whether work orders put on back order need a reason.</summary>
+        public bool RequireBackOrderReason { get; set; }
+        /// <summary>Whether two shipments may have the same name.</summary>
+        public bool AllowDuplicateShippingName { get; set; }
+        /// <summary>Whether a shipment belongs to a branch (the user's parent branches).</summary>
+        public bool BranchFiltering { get; set; }
+        /// <summary>Whether shipments between branches (internal shipments) are made.</summary>
+        public bool InternalShipments { get; set; }
+        /// <summary>Whether a shipment's weight over its trailer's capacity is shown.</summary>
+        public bool ShipmentOverCapacity { get; set; }
+        /// <summary>The scheduler report (SchedulerActiveReports ID) the shipping ETA e-mails and faxes are made of; empty for none.</summary>
+        public string ShippingETAEmailFaxReportID { get; set; } = string.Empty;
+        /// <summary>Whether a work order's assemblies can ship apart (the packing slip lists its group's assemblies).</summary>
+        public bool AllowSplitAssemblies { get; set; }
+        // Read by 135 (the schedules' main control and its tabs).
+        /// <summary>Whether a view's report XML names its columns by their column names (else by their field names).</summary>
+        public bool ViewTagUseColumnName { get; set; }
+        /// <summary>Whether a release to WIP or to complete is queued for the background release instead of run at once.</summary>
+        public bool BackgroundReleaseSchedules { get; set; }
+        /// <summary>How the schedule lists search: one of eSearchMetodWithVirtualList (0: a plain search).</summary>
+        public int SearchStyleWithVirtualListview { get; set; }
+        public bool ShowTabAllOnSchedule { get; set; }
+        public bool ShowTabCompleteOnSchedule { get; set; }
+        /// <summary>Whether completing assemblies also completes those of the related child schedules.</summary>
+        public RelatedChildScheduleCompletionBehaviors RelatedChildScheduleCompletionBehavior { get; set; }
+        /// <summary>Whether the items below their reorder point are reported after a completion.</summary>
+        public bool ShowReportOnBelowReorderPoint { get; set; }
+        /// <summary>Whether a release to WIP first shows the purchased parts and inventory warnings.</summary>
+        public bool ShowReleaseWarnings { get; set; }
+        /// <summary>Whether a release also takes the work orders of the same sales order.</summary>
+        public bool ReleaseRelatedWOBySO { get; set; }
+        public bool LoadBalancing { get; set; }
+        public bool GroupGridHideGroupBox { get; set; }
+        public bool GroupGridCollapseGroupsWhileLoading { get; set; }
+        /// <summary>Whether the reports linked to a schedule are offered (and changeable) on its release.</summary>
+        public bool CanModifyScheduleLinkReport { get; set; }
+        /// <summary>The scheduler's configuration XML as loaded; its sections are read by name (GetLoadedXML).</summary>
+        public System.Xml.XmlNode LoadedXML { get; set; }
+        // Read by 104 (the shipment's work order groups).
+        /// <summary>Whether work orders can be taken out of a shipment once it has shipped.</summary>
+        public bool CanRemoveWorkOrderOnShipmentClose { get; set; }
+        /// <summary>Whether the ETA module is on; the work order groups then show no ETA column of their own.</summary>
+        public bool ShippingETAModule { get; set; }
+        /// <summary>Whether dropping work orders on a shipment warns when they are not at its branch.</summary>
+        public bool ShippingWarnOnInvalidLocation { get; set; }
+        /// <summary>Whether the shipping module shows the shipment list beside the work orders (else the work orders alone).</summary>
+        public bool AdvancedShippingModule { get; set; }
+        /// <summary>Whether shipments are planned; a planned one is marked finished in the list.</summary>
+        public bool PlanShipment { get; set; }
+        /// <summary>Whether a closed shipment's work orders take its receiving branch as their location.</summary>
+        public bool SetWOLocationToShipmentLocation { get; set; }
+        /// <summary>Whether a shipment's paperwork, once printed, is not printed again.</summary>
+        public bool PreventPrintingShippingPaperworkWhenPrinted { get; set; }
+        /// <summary>Whether the work orders are confirmed before they ship (a cancelled confirmation is recorded).</summary>
+        public bool ConfirmationProcess { get; set; }
+        /// <summary>The colour of back ordered work orders in the shipping list.</summary>
+        public System.Drawing.Color BackOrderedColor { get; set; }
+        /// <summary>Whether this site syncs its shipments with other sites, and its multi-site ID.</summary>
+        public bool MultiSite { get; set; }
+        public string MultiSiteID { get; set; }
+
+        /// <summary>A section of the loaded configuration XML (such as MachineIntegrationParams); null when there is none.</summary>
+        public System.Xml.XmlNode GetLoadedXML(string sectionName)
+        {
+            return LoadedXML == null ? null : LoadedXML.SelectSingleNode("descendant-or-self::" + sectionName);
+        }
+
+        /// <summary>A copy of the settings (a binning module or machine integration gets its own).</summary>
+        public SchedulerConfiguration Clone()
+        {
+            return (SchedulerConfiguration)MemberwiseClone();
+        }
+    }
+
+    /// <summary>The schedule lists' search styles (SchedulerConfiguration.SearchStyleWithVirtualListview): the pages of a
+    /// search loaded by a few threads at a time, or all at once into one list without pagers.</summary>
+    public static class eSearchMetodWithVirtualList
+    {
+        public const int SearchWithShareThreading = 1;
+        public const int SearchWithSchedule = 2;
     }
 }

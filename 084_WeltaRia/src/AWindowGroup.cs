@@ -127,6 +127,8 @@ namespace WeltaRia
         public abstract AGrilleEngine GrilleEngine { get; set; }
         public abstract WindowSetList WindowSets { get; set; }
         public abstract IDataAccess DataAccess { get; set; }
+        /// <summary>The brand of the group's first window set (059's parts catalog path sets it for the drawing's context).</summary>
+        public int FirstBrandID { get; set; }
         public abstract ZALDETIA.CommonLibrary.NameValue.clsNamefValueList AvailableDiscounts { get; set; }
         public abstract DiscountInfoList AvailableDiscountInfos { get; set; }
         public abstract PromotionList AvailablePromotions { get; set; }

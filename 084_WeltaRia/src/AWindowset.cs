@@ -274,6 +274,8 @@ namespace WeltaRia
 		public abstract AGrilleApp CurrentCommonGrilleApp { get; set; }
 		public abstract AGrillePattern CurrentCommonGrillePattern { get; set; }
 		public abstract IDataAccess DataAccess { get; set; }
+		/// <summary>The brand of the data access the window set was made from (named by 059).</summary>
+		public int BrandID { get { return DataAccess == null ? 0 : DataAccess.CurrentBrandID; } }
 		public abstract bool AlwaysMirrorMulls { set; get; }
 		public abstract bool MirrorMullsVisible { set; get; }
 		public abstract string DisplayName { get; set; }

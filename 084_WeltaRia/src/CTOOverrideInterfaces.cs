@@ -450,7 +450,10 @@ namespace WeltaRia
             CopyMullDefaultOnly = 10,
             Default = 11,
             // Named by the configurator's screens (132).
-            Unknown = 12
+            Unknown = 12,
+            // Named by 132's steps configurator (appended).
+            StackWindowSetAsMulled = Default,
+            StackUnitsAsMulled = CopyMullDefaultOnly
         }
 
         #endregion //Nested Types

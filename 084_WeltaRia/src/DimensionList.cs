@@ -13,6 +13,15 @@ namespace WeltaRia
         public DimensionList(int capacity) : base(capacity) { }
         public DimensionList(ICollection collection) : base(collection) { }
 
+        /// <summary>Deep copy of each dimension (a window set's clone takes its own, 003's Windowset.Clone).</summary>
+        public override object Clone()
+        {
+            DimensionList dimensions = new DimensionList();
+            foreach (Dimension dimension in this)
+                dimensions.Add((Dimension)dimension.Clone());
+            return dimensions;
+        }
+
         public new Dimension this[int index]
         {
             get { return (Dimension)base[index]; }

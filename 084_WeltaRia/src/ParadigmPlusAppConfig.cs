@@ -23,6 +23,18 @@ namespace WeltaRia
             Load();
         }
 
+        /// <summary>The window and door configurator's: its user's configurator rights and the configuration file it was given.</summary>
+        public ParadigmPlusAppConfig(string userXML, string configFile)
+            : this(configFile)
+        {
+        }
+
+        /// <summary>A copy of the settings for another brand's data access (059's window and door configurator).</summary>
+        public ParadigmPlusAppConfig(ParadigmPlusAppConfig source)
+            : this(source, source.LoadedBrandID)
+        {
+        }
+
         /// <summary>A copy of another brand's settings, then loaded for this brand.</summary>
         public ParadigmPlusAppConfig(ParadigmPlusAppConfig source, int brandID)
         {
@@ -138,6 +150,21 @@ namespace WeltaRia
         public bool LockMullType { get; set; }
         public bool SerializeDimensionAnswerList { get; set; }
         public bool PKSetsStockUnitHash { get; set; }
+        // Settings the window and door configurator (059) reads: its screens and workflows, the SQL Server database of the brands
+        // (the setting's own name), the stained glass unit it opens, and the text shown when an empty line is edited.
+        public bool AlwaysUseStepConfigurator { get; set; }
+        public bool StainedGlassConfigurator { get; set; }
+        public int RunStainedGlassOnlyUnit { get; set; }
+        public bool UseMixedModeDataAccess { get; set; }
+        public string SqlSeverConnectionString { get; set; } = string.Empty;
+        public bool ApplyGlobalChangesToInvisibleQandA { get; set; }
+        public bool ApplyPrefsToLostAnswersOnUpdate { get; set; }
+        public string EditEmptyLineError { get; set; } = string.Empty;
+        public bool EnableTranslator { get; set; }
+        public bool GeneratePerformanceCounters { get; set; }
+        public bool SameSeriesChangeOK { get; set; }
+        public bool ShowPartsButton { get; set; }
+        public bool SkipVerticalMullSyncOnSeriesChange { get; set; }
         public bool GrillesOnGlassSubunits { get; set; }
         public bool CloneBeforeHashing { get; set; }
         public bool ApplyUnansweredInsteadOfDefaultAnswer { get; set; }
@@ -159,6 +186,8 @@ namespace WeltaRia
         public Color DrawingLineColorInsteadOfWhite { get; set; } = Color.White;
         // Settings the configurator screens (165 WeltaRia.UI) read.
         public bool AutoAdvanceToAnyProperty { get; set; }
+        // Read by 132's steps configurator: whether answering a step moves on to the next question.
+        public bool StepAutoAdvance { get; set; }
         public bool CompressTreeOnCustomItems { get; set; }
         public bool DisplayImagesForProductTreeNodes { get; set; }
         public bool SelectNumberWideFromProductTreeImages { get; set; }
@@ -332,6 +361,10 @@ namespace WeltaRia
         public bool UseSimplifiedDefaultFocus { get; set; }
         public bool ViewBOM { get; set; }
         public bool ViewSizingCalculations { get; set; }
+        /// <summary>The graphic DEC screen's (FormMain) older question tree in place of its question property list.</summary>
+        public bool UseGraphicDecQuestionTreeControl { get; set; }
+        /// <summary>The view the graphic DEC screen's View button opens at once; None for its menu.</summary>
+        public DecDefaultViewDataOptions DecDefaultViewDataOption { get; set; }
         /// <summary>The most product search results shown; 0 for no limit.</summary>
         public int LimitNumberProductSearchResults { get; set; }
         public int MaxNomenclatureSearchResults { get; set; } = int.MaxValue;

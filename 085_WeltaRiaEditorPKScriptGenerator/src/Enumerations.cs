@@ -171,7 +171,44 @@ namespace WeltaRiaEditor.PKScriptGenerator
         BaseUnitAdvancedFunction, CopyFrame, CustomPart, ExcludeCODERule, PartEqual, PartInstructionEqual, PartInstructionLike,
         PartInstructionNoPrice, PartInstructionPriced, PartLike, PartPrefixEqual, PartPrefixLike, ProductType, RemoveAssembly,
         RemoveAssmInstr, RemovePart, RemovePartByText, RemovePartInstr, RequiredPart, RequiredPartBOM, RoutingCode, SetPart,
-        SetPartByText, ShapeAdvancedFunction, StartingBay
+        SetPartByText, ShapeAdvancedFunction, StartingBay,
+        // Named by 188's rule builder (appended).
+        AdvancedCalcs, AssyAdd, AssyBasePartPriceAdd, AssyBasePartPriceSet, AssyBasePrice, AssyFinishCodeFixedPrice,
+        AssyFinishCodeFixedPriceAdd, AssyFinishCodeFixedPriceSet, AssyFinishCodePricePerProfileInch,
+        AssyFinishCodePricePerSquareFoot, AssyFinishCodeTablePrice, AssyFinishCodeTablePriceAdd,
+        AssyFinishCodeTablePriceSet, AssyPricePerPart, AssyPricingTable, AssySizingComponent,
+        AssySizingComponentOverride, AutoAssemblyReplacement, AutoBOMAddition, AutoBaseDrilling,
+        AutoExactSubAssemblyReplacement, AutoExactSubPartReplacement, AutoPartForceHiding, AutoPartForceShowing,
+        AutoPartHiding, AutoPartReflexiveDefinition, AutoPartReflexivePriceModifier, AutoPartReflexiveQuantity,
+        AutoPartReplacement, AutoPartShowing, AutoSubAssemblyOmission, AutoSubPartAddition, AutoSubPartOmission,
+        AutomaticField, BOMASIFunction, BOMAssemblyInstructionAdd, BOMAssemblyInstructionProductCodes,
+        BOMAssemblyInstructionRemove, BOMAssemblyInstructionSerialNumbers, BOMAssmInstrProperty,
+        BOMAssmInstrPropertyEvalAndSet, BOMExcludeAssembly, BOMExcludeAssemblyInstruction, BOMExcludeOccurrence,
+        BOMExcludePart, BOMExcludePartInstruction, BOMIncludeAssembly, BOMIncludeAssemblyInstruction,
+        BOMIncludeOccurrence, BOMIncludePart, BOMIncludePartInstruction, BOMInstructionValue,
+        BOMOptionsByPartInstrProperty, BOMOptionsByPartInstrPropertyEvalAndSet, BOMOptionsProperty,
+        BOMOptionsPropertyEvalAndSet, BOMOtherValue, BOMPartAssemblyAdd, BOMPartAssemblyRemove, BOMPartInstructionAdd,
+        BOMPartInstructionProductCodes, BOMPartInstructionRemove, BOMPartInstructionSerialNumbers, BOMPartRemove,
+        BOMPartReplace, BOMProductCodePartAdd, BOMProductCodePartRemove, BOMProductCodePartReplace, BOMProperty,
+        BOMPropertyEvalAndSet, BOMQuantity, BOMRoutingCodeValue, BOMRoutingCodesAddAssembly, BOMRoutingCodesAddPart,
+        BOMTotalAssemblyValue, BOMValue, BOMVarianceValue, BOMVirtualLookup, BalusterAppliedSourceRule,
+        BalusterAppliedTargetRule, BuyUp, CPQModelToOracle, CPQModelToOracleForUpdateBOM, CPQModelToOracleWeb, Chain,
+        ChangeLabel, ChangeTip, ConditionalExclude, ConditionalInclude, CopyHardware, CopySection, DataWarehouse,
+        DeleteDrillingDefinition, DeleteDrillingHoles, DeleteDrillingHolesRectangle, DisallowanceBOMTree,
+        DisallowanceBOMTreeForceHiding, DisplayMessage, DrawingDisplayByAnswer, DrawingDisplayByCustomAnswer,
+        DrillingDefinition, DrillingHole, DrillingRectangle, EligibilityChange, EligibilityTransactionDefault,
+        EnableDisable, Engineering, EvaluateRules, Exclude, FabLock, FillerAppliedSourceRule, FillerAppliedTargetRule,
+        HardwareAppliedSourceRule, HardwareAppliedTargetRule, HideField, Include, LaborAssmProperty,
+        LaborAssmPropertyEvalAndSet, LaborPartProperty, LaborPartPropertyEvalAndSet, LaborRoutingCodeProperty,
+        LaborRoutingCodePropertyEvalAndSet, OpenLink, OracleToCPQModel, PartAssemblyMod, PartBaseDependentPricingTable,
+        PartBaseDependentPricingTableAdd, PartBool, PartFinishCode, PartInstrProperty, PartInstrPropertyEvalAndSet,
+        PartProperty, PartPropertyEvalAndSet, Pasting, PersonalizeData, PricingEvalAndSet, PricingProperty,
+        PricingSection, ProductDisplayByAnswer, ProductDisplayByAnswerEvalAndSet, ProductDisplayByCustomAnswer,
+        ProductDisplayByGroup, ProductDisplayByProductType, Production, QuickLiteAppliedSourceRule, ResetAnswer, Sales,
+        SetCommodity, SetCosting, SetFab, SetHardware, SetLaborCost, SetMaterialCost, SetPricing, SetPricingFactor,
+        SetPricingGroup, SetPricingMargin, SetVisibility, ShopDrawingQuantityFormulaCondition, ShowHide, ShowHideGrid,
+        SplitterAppliedSourceRule, SplitterAppliedTargetRule, TableLookupDuringCheckout, UserSubPartAddition,
+        Validation, ValidationPricingProperty, ValidationProductElement
     }
 
     /// <summary>
@@ -220,6 +257,8 @@ namespace WeltaRiaEditor.PKScriptGenerator
         RequireAnswer,
         // Named by 147's BOM generator logic (appended).
         AddCustomValue, AppendStr, Decrease, Equal, Exit, Increase, Increment, Multiply, PrefixStr, Remove, RemoveGrilles,
+        // Named by 188's rule builder (appended).
+        CustomFilterFunction, Evaluate, Exclude, Include,
         DoNothing = None, NoAction = None
     }
 
@@ -240,7 +279,9 @@ namespace WeltaRiaEditor.PKScriptGenerator
 
         // Named by 034's templates logic (appended).
         Selected,
-        NotSelected
+        NotSelected,
+        // Named by 188's rule builder (appended).
+        Equals
     }
 
     public enum CustomFunctionTypes
@@ -263,7 +304,10 @@ namespace WeltaRiaEditor.PKScriptGenerator
         FunctionPriceCall,
         BOMValueFunctionString,
         // Named by 147's BOM generator logic (appended).
-        Window
+        Window,
+        // Named by 188's rule builder (appended).
+        Action, BOMValueAction, Condition, CustomAction, Filter, Part, PricingCalc, PricingCustomAction,
+        PricingModifier
     }
 
     public enum PriceModTypes
@@ -450,7 +494,10 @@ namespace WeltaRiaEditor.PKScriptGenerator
         WindowGroupWidth,
         SubUnitHeight,
         SubUnitWidth,
-        SubUnitFace
+        SubUnitFace,
+        // Named by 188's rule builder (appended).
+        PlatformUnitComboledFace, PlatformUnitComboledHeight, PlatformUnitComboledWidth, WrappingHeightAllUnits,
+        WrappingWidthAllUnits
     }
 
     public enum PricingDimLookupRoundingOrders
@@ -479,7 +526,10 @@ namespace WeltaRiaEditor.PKScriptGenerator
         SecondaryTarget,
         TableLookup,
         // Named by 147's BOM generator logic (appended).
-        CustomFunction, RangeLookupTable, Series
+        CustomFunction, RangeLookupTable, Series,
+        // Named by 188's rule builder (appended).
+        BOM, CustomColumn, GrilleApplication, MultiSelect, NormalCustom, Question, QuestionColumn,
+        SecondaryTargetColumn, TemplateColumn, WindowDimension
     }
 
     /// <summary>

@@ -5,8 +5,8 @@ using ZALDETIA.TELDATORCore.Elements.Scene;
 namespace ZALDETIA.TELDATORDesigner.Controls
 {
     /// <summary>
-    /// Keeps the rest of a scene in step when an element's ID is changed (written from its caller,
-    /// ModelControl).
+    /// Keeps the rest of a scene in step when an element's ID is changed (written from its callers,
+    /// ModelControl and ComplexModelControl).
     /// </summary>
     public static class ElementsValidationHelper
     {
@@ -27,6 +27,36 @@ namespace ZALDETIA.TELDATORDesigner.Controls
                         oDetail.ModelAConnectionPoint.ID = NewID;
                     if (IsModel(oDetail.ModelB, SourceModel) && IsPoint(oDetail.ModelBConnectionPoint, OldID))
                         oDetail.ModelBConnectionPoint.ID = NewID;
+                }
+            }
+        }
+
+        /// <summary>
+        /// The complex models of the scene that are SourceModel (the same instance or one of the same
+        /// ID) have their child model detail called OldID, and the connection ends that name it, take
+        /// NewID.
+        /// </summary>
+        public static void UpdateChildID(AScene Scene, ComplexModel SourceModel, string OldID, string NewID)
+        {
+            if (Scene == null || OldID == NewID)
+                return;
+
+            foreach (ComplexModel oComplexModel in Scene.ComplexModels)
+            {
+                if (oComplexModel != SourceModel && oComplexModel.ID != SourceModel.ID)
+                    continue;
+
+                foreach (ComplexModelChildModelDetail oDetail in oComplexModel.Models)
+                {
+                    if (oDetail.ChildID == OldID)
+                        oDetail.ChildID = NewID;
+                }
+                foreach (ModelToModelDetail oDetail in oComplexModel.ModelConnections)
+                {
+                    if (oDetail.ModelA != null && oDetail.ModelA.ChildID == OldID)
+                        oDetail.ModelA.ChildID = NewID;
+                    if (oDetail.ModelB != null && oDetail.ModelB.ChildID == OldID)
+                        oDetail.ModelB.ChildID = NewID;
                 }
             }
         }

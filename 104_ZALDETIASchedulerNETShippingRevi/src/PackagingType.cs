@@ -211,7 +211,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             if (cbxPackagingType.SelectedItem != null)
             {
                 Packaging packaging = (Packaging)cbxPackagingType.SelectedItem;
-                m_PackagingID = packaging.PackagingID;
+                m_PackagingID = packaging.PackagingID.ToString();
                 m_sPackagingName = packaging.Name;
                 // Weight is shown as text and parsed back by the Weight property. Both use the
                 // current culture, so the value round-trips.

@@ -108,7 +108,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 {
                     ArrayList arrWorkOrderGroupIDs = new ArrayList();
 
-                    GetWorkOrderGroupsFromShipment(oShipmentList, out arrWorkOrderGroupIDs);
+                    GetWorkOrderGroupsFromShipment(new ArrayList(oShipmentList), out arrWorkOrderGroupIDs);
 
                     m_oDataAccess.GetOrdersForWorkOrderGroup(oView, arrWorkOrderGroupIDs, string.Empty, Type);
                 }
@@ -803,7 +803,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 // '#' are removed. Names that still contain characters not allowed in an XML name
                 // make WriteStartElement throw, which aborts the whole file.
                 myXmlTextWriter.WriteStartElement(EscapeXMLStartElement(viewField.Name.Trim()),null);
-                myXmlTextWriter.WriteString(viewfield.Value);
+                myXmlTextWriter.WriteString(Convert.ToString(viewfield.Value));
                 myXmlTextWriter.WriteEndElement();
             }
         }
@@ -982,7 +982,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             if (shipment.IsInternal)
             {
                 System.Data.DataTable dt = null;
-                if ( !( shipment.ReceivingBranchID == Guid.Empty.ToString() || shipment.ReceivingBranchID == "0") )
+                if ( !( shipment.ReceivingBranchID.ToString() == Guid.Empty.ToString() || shipment.ReceivingBranchID.ToString() == "0") )
                 {
                    dt = m_oDataAccess.GetBranch(shipment.ReceivingBranchID);}
                 if (dt != null)
@@ -1284,7 +1284,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
                 if (workOrder.SplitFlag)
                 {
-                    oOF.ItemID = workOrder.WorkOrderID;
+                    oOF.ItemID = workOrder.WorkOrderID.ToString();
                 }
                 else
                 {

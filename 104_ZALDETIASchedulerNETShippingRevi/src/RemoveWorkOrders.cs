@@ -488,8 +488,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         #region "Private functions "
         private void LoadData()
         {            
-            // Only Planned, InProgress and Shipped shipments can be move targets.
-            m_ShipmentList = m_DataAccess.GetShipments(new ShipmentStatus[] { ShipmentStatus.Planned, ShipmentStatus.InProgress, ShipmentStatus.Shipped });
+            // Only not loaded, partially loaded and shipped shipments can be move targets.
+            m_ShipmentList = m_DataAccess.GetShipments(new ShipmentStatus[] { ShipmentStatus.NotLoaded, ShipmentStatus.PartiallyLoaded, ShipmentStatus.Shipped });
             System.Data.DataTable dt = null;
             if (dt == null)
             {
@@ -513,7 +513,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             {
                 // Leaves out the shipment being edited, so work orders cannot be moved into the
                 // shipment they are already in.
-                if (oShipment.ID != m_ShipmentID)
+                if (oShipment.ID.ToString() != m_ShipmentID)
                 {
                     System.Data.DataRow odr = dt.NewRow();
                     // For example, shipment number 1042 named North is shown as "1042 - North".

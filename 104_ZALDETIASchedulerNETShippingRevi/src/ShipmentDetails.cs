@@ -236,7 +236,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         ZALDETIABox.Show("A Shipping Branch must be selected for this shipment.", "No Branch for Shipment");
                         return false;
                     }
-                    m_oShipment.BranchID = cbxBranches.SelectedValue.ToString();
+                    m_oShipment.BranchID = Convert.ToInt32(cbxBranches.SelectedValue);
                 }
 
 			    if (m_oConfig.InternalShipments && chkInternal.Checked)
@@ -263,7 +263,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         ZALDETIABox.Show("Internal shipments must have a receiving location.", "No Receiving Location");
                         return false;
                     }
-					m_oShipment.ReceivingBranchID = guidOrIntID;
+					m_oShipment.ReceivingBranchID = Convert.ToInt32(guidOrIntID);
                     // NewInternal is set only on create, so editing an internal shipment keeps its
                     // current internal status.
                     if (!m_bIsEdit)
@@ -302,7 +302,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 					// The zones combo holds plain names, so the zone ID is looked up by that name
 					// in m_alShippingZones.
 					m_oShipment.ShippingZoneID = 
-						Convert.ToString(MyUtilities.FindSelectedShipZone(m_alShippingZones,
+						(MyUtilities.FindSelectedShipZone(m_alShippingZones,
                         m_oShipment.ShippingZone.ToString()).ShippingZoneID);
 				}
 
@@ -345,7 +345,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     // having a changed ship date. Only those are queued.
                     WorkOrderList workOrdersWithNewShipDate = 
                         m_oDataAccess.GetWorkOrdersWithChangedShipDate(allWorkOrders, 
-                        m_oShipment.ShipDate, ShipDateCheckTypes.DateChanged);
+                        m_oShipment.ShipDate, (int)ShipDateCheckTypes.ShipmentShipDate);
                     if (workOrdersWithNewShipDate.Count > 0)
                     {
                         //get a shipping communication note
@@ -583,12 +583,12 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 				ckxFinishPlanning.Checked = m_oShipment.IsFinishPlanning;
 
 				// A sentinel branch ID leaves the combo on its default selection.
-				if( m_oShipment.BranchID != Guid.Empty.ToString() && m_oShipment.BranchID != "0")
+				if( m_oShipment.BranchID.ToString() != Guid.Empty.ToString() && m_oShipment.BranchID.ToString() != "0")
 				{
 					cbxBranches.SelectedValue = m_oShipment.BranchID;
 				}
 
-                if (m_oShipment.ReceivingBranchID != Guid.Empty.ToString() || m_oShipment.ReceivingBranchID != "0")
+                if (m_oShipment.ReceivingBranchID.ToString() != Guid.Empty.ToString() || m_oShipment.ReceivingBranchID.ToString() != "0")
                 {
                     if (m_oConfig.UseFENMEROSchema)
                     {
@@ -596,7 +596,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         // match is selected.
                         foreach (NameInt lItem in cbxReceivingLocation.Items)
                         {
-                            if (lItem.ID.ToString() == m_oShipment.ReceivingBranchID)
+                            if (lItem.ID.ToString() == m_oShipment.ReceivingBranchID.ToString())
                             {
                                 cbxReceivingLocation.SelectedItem = lItem;
                             }
@@ -606,7 +606,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     {
                         foreach (NameGUID lItem in cbxReceivingLocation.Items)
                         {
-                            if (lItem.ID.ToString() == m_oShipment.ReceivingBranchID)
+                            if (lItem.ID.ToString() == m_oShipment.ReceivingBranchID.ToString())
                             {
                                 cbxReceivingLocation.SelectedItem = lItem;
                             }

@@ -123,7 +123,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 					WorkOrder oWO = new WorkOrder();
 
 					if (dr["WorkOrderID"] != DBNull.Value)
-						oWO.WorkOrderID = dr["WorkOrderID"].ToString();
+						oWO.WorkOrderID = Convert.ToInt32(dr["WorkOrderID"]);
 					if (dr["WorkOrderNumber"] != DBNull.Value)
 						oWO.WorkOrderNumber = dr["WorkOrderNumber"].ToString();
 
@@ -196,7 +196,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 					if (m_oSchedConfig.UseFENMEROSchema)
 						this.tscboShipment.ComboBox.SelectedValue = Convert.ToInt32(m_oDefaultShipment.ID);
 					else
-						this.tscboShipment.ComboBox.SelectedValue = new Guid(m_oDefaultShipment.ID);
+						this.tscboShipment.ComboBox.SelectedValue = new Guid(m_oDefaultShipment.ID.ToString());
 				}
 			}
 			catch(Exception ex)
@@ -223,7 +223,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 				// Assemblies are fetched once per work order and kept on the WorkOrder, so checks
 				// and shipment choices survive switching between work orders.
 				if (oWO.Assemblies == null || oWO.Assemblies.Count == 0)
-					oWO.Assemblies = this.GetAssemblyInformation(oWO.WorkOrderID);
+					oWO.Assemblies = this.GetAssemblyInformation(oWO.WorkOrderID.ToString());
 
 				PopulateAssemblies(oWO);
 			}
@@ -248,26 +248,25 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 						dgvAssemblies.Rows[workOrderIndex].Cells["chCurrentShipment"].Value = oAS.CurrentShipmentNumber + " - " + oAS.CurrentShipmentName;
 
 					// The default shipment is shown only when no choice has been recorded yet. A
-					// recorded Guid.Empty or "0" leaves the cell blank.
-					if (oAS.AddToNewShipmentID == null && m_oDefaultShipment != null)
+					// recorded 0 leaves the cell blank.
+					if (oAS.AddToNewShipmentID == 0 && m_oDefaultShipment != null)
 					{
 						if (m_oSchedConfig.UseFENMEROSchema)
 							dgvAssemblies.Rows[workOrderIndex].Cells["chAddToShipment"].Value = Convert.ToInt32(m_oDefaultShipment.ID);
 						else
-							dgvAssemblies.Rows[workOrderIndex].Cells["chAddToShipment"].Value = new Guid(m_oDefaultShipment.ID);
+							dgvAssemblies.Rows[workOrderIndex].Cells["chAddToShipment"].Value = new Guid(m_oDefaultShipment.ID.ToString());
 					}
-					else if (oAS.AddToNewShipmentID != null)
-						if (oAS.AddToNewShipmentID != Guid.Empty.ToString() && oAS.AddToNewShipmentID != "0")
+					else if (oAS.AddToNewShipmentID != 0)
 						{
 							if (m_oSchedConfig.UseFENMEROSchema)
 								dgvAssemblies.Rows[workOrderIndex].Cells["chAddToShipment"].Value = Convert.ToInt32(oAS.AddToNewShipmentID);
 							else
-								dgvAssemblies.Rows[workOrderIndex].Cells["chAddToShipment"].Value = new Guid(oAS.AddToNewShipmentID);
+								dgvAssemblies.Rows[workOrderIndex].Cells["chAddToShipment"].Value = new Guid(oAS.AddToNewShipmentID.ToString());
 						}
 
 					// Sequences with no current shipment start checked. This matches
 					// GetAssemblyInformation, which flags them when ShipmentID is null.
-					if (oAS.CurrentShipmentID == null && oAS.AddToNewShipment)
+					if (oAS.CurrentShipmentID == 0 && oAS.AddToNewShipment)
 						dgvAssemblies.Rows[workOrderIndex].Cells["chCheck"].Value = true;
 				}
 			}
@@ -322,12 +321,12 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 					if (dr["Status"] != DBNull.Value)
 						oAssSeq.Status = (AssemblyStatus)Convert.ToInt32(dr["Status"]);
 					if (dr["AssemblySequenceID"] != DBNull.Value)
-						oAssSeq.AssemblySequenceID = dr["AssemblySequenceID"].ToString();
+						oAssSeq.AssemblySequenceID = Convert.ToInt32(dr["AssemblySequenceID"]);
 					if (dr["WorkOrderGroupID"] != DBNull.Value)
-						oAssSeq.WorkOrderGroupID = dr["WorkOrderGroupID"].ToString();
+						oAssSeq.WorkOrderGroupID = new Guid(dr["WorkOrderGroupID"].ToString());
 					// A null ShipmentID marks the sequence to be added to a new shipment.
 					if (dr["ShipmentID"] != DBNull.Value)
-						oAssSeq.CurrentShipmentID = dr["ShipmentID"].ToString();
+						oAssSeq.CurrentShipmentID = Convert.ToInt32(dr["ShipmentID"]);
 					else
 						oAssSeq.AddToNewShipment = true;
 					if (dr["ShipmentNumber"] != DBNull.Value)
@@ -386,7 +385,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 					foreach(AssemblySequence oAS in oWO.Assemblies)
 						if (oAS.AddToNewShipment)
 						{
-							if (oAS.AddToNewShipmentID == null || oAS.AddToNewShipmentID.Length == 0)
+							if (oAS.AddToNewShipmentID == 0)
 							{
 								MessageBox.Show("Please specify a shipment for every assembly sequence that is being split.",
 									"Split Assemblies",MessageBoxButtons.OK,MessageBoxIcon.Exclamation);
@@ -430,10 +429,10 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 					// default shipment, go to the default shipment, with the default as both new
 					// and old ID. Both conditions require a default shipment, so without one these
 					// work orders contribute nothing.
-					oWO.Assemblies = this.GetAssemblyInformation(oWO.WorkOrderID);
+					oWO.Assemblies = this.GetAssemblyInformation(oWO.WorkOrderID.ToString());
 					if (oWO.Assemblies != null)
 						foreach(AssemblySequence oAS in oWO.Assemblies)
-							if (oAS.CurrentShipmentID == null && m_oDefaultShipment != null ||
+							if (oAS.CurrentShipmentID == 0 && m_oDefaultShipment != null ||
 								(m_oDefaultShipment != null && oAS.CurrentShipmentID == m_oDefaultShipment.ID))
 							{
 								if (sbAssemblySequenceIDs.Length > 0)
@@ -593,7 +592,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 				 rowIndex = this.dgvAssemblies.SelectedCells[0].RowIndex;
 				AssemblySequence oAS = (AssemblySequence)this.dgvAssemblies.Rows[rowIndex].Tag;
 				if (m_cboAddToShipment.SelectedValue != null)
-					oAS.AddToNewShipmentID = m_cboAddToShipment.SelectedValue.ToString();
+					oAS.AddToNewShipmentID = Convert.ToInt32(m_cboAddToShipment.SelectedValue);
 			}
 		}
 
@@ -611,7 +610,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         // set in PopulateAssemblies never passed through the combo handler.
                         if (oAS.AddToNewShipment && this.dgvAssemblies.Rows[e.RowIndex].Cells["chAddToShipment"].Value != null)
                         {
-                            oAS.AddToNewShipmentID = this.dgvAssemblies.Rows[e.RowIndex].Cells["chAddToShipment"].Value.ToString();
+                            oAS.AddToNewShipmentID = Convert.ToInt32(this.dgvAssemblies.Rows[e.RowIndex].Cells["chAddToShipment"].Value);
                         }
                     }
                 }
@@ -652,7 +651,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
 						AssemblySequence oAS = (AssemblySequence)this.dgvAssemblies.Rows[rowIndex].Tag;
 						if (oAS != null)
-							oAS.AddToNewShipmentID = this.tscboShipment.ComboBox.SelectedValue.ToString();
+							oAS.AddToNewShipmentID = Convert.ToInt32(this.tscboShipment.ComboBox.SelectedValue);
 					}
 				}
 			}

@@ -239,11 +239,11 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
         private void AddTrailer()
         {
-            Truck oTruck = new Truck(m_oDataAccess.SchedulerConfiguration.UseFENMEROSchema);
+            Truck oTruck = new Truck();
             if (m_oDataAccess.SchedulerConfiguration.UseFENMEROSchema)
             {
-                // Under the FENMERO schema a new truck starts with id "0".
-                oTruck.ID = "0";
+                // Under the FENMERO schema a new truck starts with id 0.
+                oTruck.ID = 0;
             }
 
             AddEditTrailer oForm = new AddEditTrailer();
@@ -268,7 +268,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             Truck oTruck = (Truck)item.Tag;
             // The dialog edits a clone, so Cancel leaves the Truck shown in the list unchanged.
             // The edit is passed as true, where Add passes false.
-            Truck oClonedTruck = oTruck.CloneMe(m_oDataAccess.SchedulerConfiguration.UseFENMEROSchema);
+            Truck oClonedTruck = oTruck.CloneMe();
             
             AddEditTrailer oForm = new AddEditTrailer();
             oForm.Initialize(oClonedTruck, true, m_oDataAccess.GetUserParentBranches(m_clsAppObject.User.UserID), m_clsAppObject.User.ParentBranchDefault, m_oDataAccess.SchedulerConfiguration.UseFENMEROSchema);

@@ -547,7 +547,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             // A new connection is created for each document and replaces the application object's
             // RemoteDataAccessSQL.
             RemoteDataAccessSQL.RemoteDataAccessSQL remoteDataAccessSQL = new RemoteDataAccessSQL.RemoteDataAccessSQL();
-            remoteDataAccessSQL.Initialize(m_oAppObject.AppConfig.SQLServerConnectionString);
+            remoteDataAccessSQL.Initialize(m_oAppObject.AppConfig.SQLServerConnectionString, m_oAppObject.AppConfig);
             m_oAppObject.RemoteDataAccessSQL = remoteDataAccessSQL;
             // The queue date comes from the server clock, not the local one, so entries from
             // different workstations order consistently.

@@ -77,7 +77,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             m_DataAccess = DataAccess;
 
             // set shipment id
-            m_ShipmentID = oShipment.ID;
+            m_ShipmentID = oShipment.ID.ToString();
             rbtnMove.Text = "Remove the unloaded work orders from this Shipment  \"" + oShipment.ShipmentNumber + " - " + oShipment.Name + "\"";
 
             // set icon image
@@ -612,8 +612,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         {
             // Only open, partially loaded or partially shipped shipments can receive moved work
             // orders.
-            ShipmentStatus[] shipmentStatuses = {ShipmentStatus.Open, 
-                                                 ShipmentStatus.PartialLoaded,
+            ShipmentStatus[] shipmentStatuses = {ShipmentStatus.NotLoaded, 
+                                                 ShipmentStatus.PartiallyLoaded,
                                                  ShipmentStatus.PartialShipped};
 
             m_ShipmentList = m_DataAccess.GetShipments(shipmentStatuses);
@@ -641,7 +641,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             foreach (Shipment oShipment in m_ShipmentList)
             {
                 // The current shipment is left out, so it cannot be its own move target.
-                if (oShipment.ID != m_ShipmentID)
+                if (oShipment.ID.ToString() != m_ShipmentID)
                 {
                     DataRow myDataRow = myShipmentRefTable.NewRow();
                     myDataRow["Description"] = oShipment.ShipmentNumber + " - " + oShipment.Name;

@@ -284,7 +284,12 @@ namespace ZALDETIA.CommonLibrary
         Resolving = 136,
         // Named by the configurator's screens (132).
         CannotCertify = DontAllowCertify,
-        CannotOrder = DontAllowOrder
+        CannotOrder = DontAllowOrder,
+        // Named by 059's window and door configurator (appended).
+        DoNotSendToOrders = 137,
+        Incomplete = 138,
+        ResultsChanged = 139,
+        StopAll = 140
     }
 
     public enum TransactionStatuses
@@ -512,7 +517,15 @@ namespace ZALDETIA.CommonLibrary
         Nomenclature = 2097152,
         ProductChanged = 4194304,
         ProductSelection = 8388608,
-        SuggestedChanges = 16777216
+        SuggestedChanges = 16777216,
+        // Named by 132's steps configurator (appended).
+        ChangeOrder = ProductChanged,
+        DecChangeWorkflowProdSel = ProductSelection,
+        Editing = Configurator,
+        MonsterMull = ChangeMull,
+        ProdSelForNewSettingsWindow = ProductSelection,
+        ResetAnswers = ClearAnswers,
+        UnitMull = MullUnit
     }
 
     public enum WPFTextAlignment
@@ -600,7 +613,10 @@ namespace ZALDETIA.CommonLibrary
         // Named by 138.
         NoError = Success,
         // Named by 107.
-        Ok = Success
+        Ok = Success,
+        // Named by 059's window and door configurator (appended).
+        Successful = Success,
+        UnknownError = UNKNOWN
     }
 
     public enum TranslationTables

@@ -4,6 +4,8 @@ namespace ZALDETIA.CommonLibrary
     public enum FaxDataSources
     {
         Outbound = 0,
-        Quotation = 1
+        Quotation = 1,
+        /// <summary>The document is the queue row's own FaxData (104's shipping ETA e-mail and fax).</summary>
+        Database = 2
     }
 }

@@ -41,6 +41,18 @@ namespace ZALDETIA.CommonLibrary
         UnableToFindRequestedValue = 33,
         UnableToTranslationResult = 34,
         // 233's result for a line the change cannot apply to (shown as the line's status, then dropped).
-        NoResultAffects = 35
+        NoResultAffects = 35,
+        // Named by 059's window and door configurator (appended).
+        AnswerNotFound = 36,
+        BrandProductChangeInRoomConfigurator = 37,
+        Cancelled = 38,
+        Exception = 39,
+        NoMatchingOrders = 40,
+        NoResult = 41,
+        PartialResult = 42,
+        UnexpectedError = UnexpectedErrorInGlobalChanges,
+        UnsupportedQuestionType = GlobalChangesNotSupportedForQuestion,
+        ValueNotAccepted = 43,
+        ViolatesLimitations = HardLimitationTriggered
     }
 }

@@ -11,5 +11,8 @@ namespace ZALDETIA.CommonLibrary
         int ViewID { get; set; }
         ActiveReportLayoutType LayoutType { get; }
         System.Collections.Generic.List<ScriptReference> ScriptReferences { get; }
+        string PrinterName { get; set; }
+        int QuantityToPrint { get; set; }
+        string DataSourceFileName { get; set; }
     }
 }

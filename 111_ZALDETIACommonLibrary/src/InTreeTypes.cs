@@ -15,6 +15,8 @@ namespace ZALDETIA.CommonLibrary
         WinSet = WindowSet,
         Prod = ProductTree,
         Brand = 6,
-        ProdGpsSearch = 7
+        ProdGpsSearch = 7,
+        // Named by 059's window and door configurator (appended).
+        Series = SeriesFamily
     }
 }

@@ -679,7 +679,9 @@ namespace ZALDETIA.CommonLibrary
 		SAE = Imperial,
 		// Named by the room configurator (193): millimetres are the metric measure.
 		Millimetre = Metric,
-		Double = 151
+		Double = 151,
+		// Named by 132's steps configurator (appended).
+		One_Inch_Nominal = 152
 	}
 
 	public enum MeasurementTypesFractionTolerance
@@ -700,7 +702,9 @@ namespace ZALDETIA.CommonLibrary
 		// Named by the configurator's screens (132).
 		In16ths = Sixteen,
 		Sixty4ths = SixtyFour,
-		ThirtySecondsOver = 4
+		ThirtySecondsOver = 4,
+		// Named by 132's steps configurator (appended).
+		Hexadecimal = Sixteen
 	}
 
 	public enum MessageEncodingType
@@ -1248,7 +1252,9 @@ namespace ZALDETIA.CommonLibrary
 		ClassAddedToCache = 0x40,
 		Assembly = AssemblyLoading,
 		MRU = MRUPreLoad,
-		MRULoading = MRUPreLoad
+		MRULoading = MRUPreLoad,
+		// Named by 059's window and door configurator: the cache's counts once it is built.
+		MRUContents = 0x80
 	}
 
 	public enum PKConversionErrorLevels
@@ -1328,7 +1334,14 @@ namespace ZALDETIA.CommonLibrary
 		// Named by 059's LoadTestHarnessPKDLLInfo (the PK folder's subfolders: w, ws, common, ga, gp, p, ge, library PK*.dll, windowgroup, wrap).
 		PPlusApplication = Window, PKProductConfiguration = Windowset, PKCommon = Common, PKGrilleApplication = GrilleApp,
 		PKGrilleProcedure = GrillePattern, PKProcedure = Parametric, PProcedureApplicationObject = GrilleEngine,
-		PPlusApplicationObject = Library, PKWindowgroupApplication = WindowGroup, PKWrapApplication = Wrap
+		PPlusApplicationObject = Library, PKWindowgroupApplication = WindowGroup, PKWrapApplication = Wrap,
+		// Named by 059's window and door configurator (appended).
+		Glass = 16,
+		MRU = 17,
+		MRUMapping = 18,
+		MuntinGrid = 19,
+		Spacer = 20,
+		Tube = 21
 	}
 
 	/// <summary>
@@ -1949,7 +1962,10 @@ namespace ZALDETIA.CommonLibrary
 		// Named by the line configurators (021, 138).
 		None = NoChange, NoChanges = NoChange,
 		// Named by 107 (the user decides: no forced change).
-		UserChoice = NoChange
+		UserChoice = NoChange,
+		// Named by 059's window and door configurator (appended).
+		Unchanged = NoChange,
+		Undefined = 3
 	}
 
 	public enum QuoteTabs

@@ -50,5 +50,7 @@ namespace ZALDETIA.CommonLibrary
         PrimusWindow = 105,
         Summary = 106,
         TOHB4B = 107,
+        // Named by 059's window and door configurator (appended).
+        WebCenterPointTablet = TabletCenterPoint
     }
 }

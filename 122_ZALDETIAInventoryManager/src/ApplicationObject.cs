@@ -1,5 +1,6 @@
 // The inventory manager's application object (missing from the first commit; written from its callers: the part
-// converter here, and 135's schedule controls, which are handed one): the scheduler configuration it was set up with.
+// converter here, and 135's schedule controls, which are handed one): the scheduler configuration it was set up with,
+// and the business logic the host hands in.
 using ZALDETIA.SchedulerNET;
 
 namespace ZALDETIA.InventoryManager
@@ -7,6 +8,8 @@ namespace ZALDETIA.InventoryManager
     public class ApplicationObject
     {
         public SchedulerConfiguration AppConfig { get; private set; }
+
+        public IBusinessLogic BusinessLogic { get; set; }
 
         public void Initialize(SchedulerConfiguration config)
         {

@@ -137,7 +137,7 @@ namespace WeltaRia.DECGraphic
         /// Overload allows for configuration chain, context chain and subconfigurator information to
         /// be handed to configurator.
         /// </remarks>
-        public CombinedProductSelectionAndDEC(CombinedProductSelectionAndDECConfiguration Configuration, ConfigurationSessionContexts Context, SubconfiguratorContextInformation SubconfiguratorContextInformation, Limitations oLimitation)
+        public CombinedProductSelectionAndDEC(CombinedProductSelectionAndDECConfiguration Configuration, ConfigurationSessionContexts Context, SubconfiguratorContextInformation SubconfiguratorContextInformation = null, Limitations oLimitation = null)
         {
             InitializeComponent();
 

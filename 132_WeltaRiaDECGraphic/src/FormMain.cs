@@ -24,6 +24,8 @@ using TerminalServer = ZALDETIA.CommonLibrary.TerminalServer.TerminalServer;
 
 namespace WeltaRia.DECGraphic
 {
+	using Point = System.Drawing.Point;
+
 	/// <summary>
 	/// Summary description for FormMain.
 	/// </summary>
@@ -44,7 +46,7 @@ namespace WeltaRia.DECGraphic
         private bool m_bUseThreadForAnswers = true;
         private bool m_bCreateCustomMulledUnit = false;
         private bool m_bShowViewData = true;
-        private WeltaRia.DEC.DecDialogResults m_eDecResult;
+        private WeltaRia.DEC.DecDialogResults m_eDecResult = WeltaRia.DEC.DecDialogResults.Cancel;
         private string m_sQuickCodeForSwitch;
         private ZALDETIA.CommonLibrary.ConfiguratorTypes m_TypeForSwitch;
         private bool m_FoundAutoAdvanceControl;
@@ -100,7 +102,7 @@ namespace WeltaRia.DECGraphic
 		#region Constructors / Desctructors
 
 		public FormMain(DecGraphicConfiguration DECConfiguration, ConfiguratorAppObject oConfigApp, clsQuotation quote, Limitations
-            oLimitation)
+            oLimitation = null)
 		{
 			//
 			// Required for Windows Form Designer support
@@ -230,8 +232,8 @@ namespace WeltaRia.DECGraphic
             if (m_oConfigApp.AppConfig.UseSharedAppFolderForTerminalServices &&
                 TerminalServer.IsTerminalSession() &&
                 ((m_oConfigApp.AppConfig.SharedDatabasesForTerminalServices &
-                ApplicationSetting.TerminalServicesCalcEngComponents.Database) ==
-                ApplicationSetting.TerminalServicesCalcEngComponents.Database))
+                SharedDatabasesForTerminalServices.PKDatabase) ==
+                SharedDatabasesForTerminalServices.PKDatabase))
             {
                 string sBaseDirectory = TerminalServer.GetTrueBaseDirectory();
             }

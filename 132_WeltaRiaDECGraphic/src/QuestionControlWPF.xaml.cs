@@ -73,6 +73,12 @@ namespace WeltaRia.DECGraphic
             RefreshAnswerDisplay();
         }
 
+        /// <summary>Shows text entered outside the question (the unit complete display's comment) as its answer.</summary>
+        public void UpdateAnswerByPlugin(string AnswerText)
+        {
+            UpdateAnswerText(AnswerText, null);
+        }
+
         private void RefreshAnswerDisplay()
         {
             // The override display text is used whenever it is not empty. Otherwise the raw answer

@@ -26,6 +26,7 @@ namespace WeltaRia.DECGraphic
         internal TextBlock tbTopInfo;
         internal TextBlock tbQuantity;
         internal TextBox txtQuantity;
+        internal TextBox txtCommentRoom;
         internal ScrollViewer scrollViewerAccordion;
         internal StackPanel stackPanelAccordion;
         internal WrapPanel panelStopTypeLegend;
@@ -282,6 +283,7 @@ namespace WeltaRia.DECGraphic
             txtQuantity.GotFocus += txtQuantity_GotFocus;
             txtQuantity.PreviewKeyUp += txtQuantity_PreviewKeyUp;
             txtQuantity.TextChanged += txtQuantity_TextChanged;
+            txtCommentRoom = new TextBox { Name = "txtCommentRoom" };
 
             scrollViewerAccordion = new ScrollViewer { Name = "scrollViewerAccordion" };
             stackPanelAccordion = new StackPanel { Name = "stackPanelAccordion" };

@@ -167,7 +167,7 @@ namespace WeltaRia.DECGraphic
                             DimensionList failedDimensions;
                             // The last argument is the index of the windowset just added, which is
                             // the final one in the group.
-                            BusinessLogicNomenclature.ApplyNomenclature(AssessmentWindowGroup, WindowGroup, false, out failedQAPairs, out failedDimensions, out _, out failedLQList, true, null, null, NomenclatureRoles.LoadedFrom, null, false, WindowGroup.WindowSets.Count - 1);
+                            BusinessLogicNomenclature.ApplyNomenclature(AssessmentWindowGroup, WindowGroup, false, out failedQAPairs, out failedDimensions, out _, ref failedLQList, true, null, null, NomenclatureRoles.LoadedFrom, null, false, WindowGroup.WindowSets.Count - 1);
                             // failedLimits stays null unless this runs. SetInDECMode receives null
                             // when there is no assessment to compare against.
                             WeltaRia.BusinessLogic.BusinessLogicDEC.ConstructFailedNomenclatureLimitations(AssessmentWindowGroup, failedDimensions, failedQAPairs, ref failedLimits);

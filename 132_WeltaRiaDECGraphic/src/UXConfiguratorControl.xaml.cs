@@ -527,6 +527,10 @@ namespace WeltaRia.DECGraphic
         /// without dispatching.
         /// </summary>
         private WeltaRia.BusinessLogic.AnswerTag _nomenclatureBrandIDFilterAnswer;
+        /// <summary>The nomenclature attributes answered for the unit; cleared when its brand changes.</summary>
+        private WeltaRia.Data.QAPairList m_oNomenclatureAttributes;
+        /// <summary>Set by a host that opens the subconfigurator for a subassembly unit.</summary>
+        public bool IsSubAssemblyUnit { get; set; }
         /// <summary>
         /// Snapshots of earlier questions and answers, kept for comparison with the current
         /// answers.

@@ -38,7 +38,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         bool m_bEditMode;
         ZALDETIA.View.IView m_oView ;
         ViewTypes m_eViewType;
-        AssemblyStatus m_eCurrentStatus;
+        protected AssemblyStatus m_eCurrentStatus;
 
         private BaseListViewControl baseListViewControl1;
         private BaseToolBarControl baseToolBarControl1;
@@ -47,7 +47,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         public  AllControl()
         {
             InitializeComponent();
-            m_eCurrentStatus = AssemblyStatus.SCHEDULED;		
+            m_eCurrentStatus = AssemblyStatus.Shipped;		
         }
 
         public ViewTypes ViewType

@@ -14,6 +14,7 @@ using TenTec.Windows.iGridLib;
 using System.Collections.Generic;
 using System.Text;
 using ZALDETIA.SchedulerNET.ToUser;
+using Scheduling = ZALDETIA.CommonLibrary.Scheduling;
 
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
@@ -497,7 +498,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             // For example, "C:\Apps\Scheduler\Schedules.dll" gives
             // "C:\Apps\Scheduler\BaseSchedulesControl.xml". Every status uses the same file and
             // writes its own node.
-            this.m_sPreferenceFile = sSchedulesModuleDLLPath.Substring(0, sSchedulesModuleDLLPath.LastIndexOf("\\")) + "\\" + PREFERENCE_FILE_NAME;
+            this.m_sPreferenceFile = Path.GetDirectoryName(sSchedulesModuleDLLPath) + "\\" + PREFERENCE_FILE_NAME;
             this.InitializeControls();
             // LoadPreferences(true) always leaves m_oView set, which SetUserSecurity needs for the
             // edit-filter check. m_sPreferenceFile must be assigned before this call.
@@ -2141,7 +2142,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             this.groupGrid1DefaultCellStyle = new TenTec.Windows.iGridLib.iGCellStyle(true);
             this.groupGrid1DefaultColHdrStyle = new TenTec.Windows.iGridLib.iGColHdrStyle(true);
             this.groupGrid1RowTextColCellStyle = new TenTec.Windows.iGridLib.iGCellStyle(true);
-            this.grdViewGrid = new DorroTo.GroupGrid.GroupGridControl("YOUR_GRID_LICENSE_KEY");
+            this.grdViewGrid = new DorroTo.GroupGrid.GroupGridControl();
             this.ContextMenuStrip1.SuspendLayout();
             this.statusStripSchedule.SuspendLayout();
             this.toolStripContainer1.BottomToolStripPanel.SuspendLayout();
@@ -2733,7 +2734,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                             m_oView = frmChangeView.SelectedView;
                             if (m_oView.Default)
                             {
-                                string defaultViewID = m_oDataAccess.GetParentMasterSchedule(m_gScheduleID).DefaultViewID;
+                                string defaultViewID = m_oDataAccess.GetParentMasterSchedule(m_gScheduleID).DefaultViewID.ToString();
                                 if (defaultViewID != Guid.Empty.ToString() && defaultViewID != "0")
                                 {
                                     m_oView = m_oDataAccess.GetView(defaultViewID);
@@ -2765,7 +2766,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                             if (m_oView.Default)
                             {
                                 //here we need to get the right view ID based on the default schedule view
-                                string defaultViewID = m_oDataAccess.GetMasterSchedule(m_gScheduleID).DefaultViewID;
+                                string defaultViewID = m_oDataAccess.GetMasterSchedule(m_gScheduleID).DefaultViewID.ToString();
                                 if (defaultViewID != Guid.Empty.ToString() && defaultViewID != "0")
                                 {
                                     m_oView = m_oDataAccess.GetView(defaultViewID);

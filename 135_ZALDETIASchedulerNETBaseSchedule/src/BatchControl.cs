@@ -4,6 +4,7 @@ using System.Data;
 using System.Data.SqlClient;
 using System.Drawing;
 using System.Windows.Forms;
+using ListViewColumnSorter = ZALDETIA.UserManagement.ListViewColumnSorter;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 {
@@ -538,7 +539,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 		private void RunMachines(object sender, EventArgs e)
 		{
 			if(RunMachinesEvent != null)
-				RunMachinesEvent(false);
+				RunMachinesEvent(ScheduleControlSource.FromBatch);
 		}//end RunMachines
 	}//end class
 }//end namespace

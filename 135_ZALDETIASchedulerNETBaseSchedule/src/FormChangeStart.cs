@@ -38,9 +38,9 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         private NameIntList m_alIntAllShifts;
         private NameInt m_oIntShift;
 
-        private ZALDETIA.SchedulerNET.Configuration.SchedulerConfiguration m_oSchedConfig;
+        private SchedulerConfiguration m_oSchedConfig;
         private System.DateTime m_dtStartDate;
-        private ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.BaseDataAccess m_oBaseDataAccess;
+        private BaseDataAccess m_oBaseDataAccess;
         private ZALDETIA.TrackingShared.TrackingDataAccess m_oTrackDataAccess;
         private ZALDETIA.InventoryManager.IBusinessLogic m_InvAppObject;
         private ZALDETIA.ApplicationObject.clsApplicationObject m_clsAppObject;
@@ -52,7 +52,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         /// <summary>
         /// Reused for every chart rebuild and cleared after each one.
         /// </summary>
-        private List<string> alAssmSeqIDs = new List<string>();
+        private List<int> alAssmSeqIDs = new List<int>();
         private List<string> alWorkOrderIDs;
         private string[] m_sStartReadable = new string[4];
         private Hashtable htStartEnums = new Hashtable();
@@ -103,8 +103,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             object allShifts,
             System.DateTime startDate,
             string shiftID,
-            ZALDETIA.SchedulerNET.Configuration.SchedulerConfiguration oConfig,
-            ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.BaseDataAccess oDataAccess,
+            SchedulerConfiguration oConfig,
+            BaseDataAccess oDataAccess,
             System.Drawing.Icon icon,
             clsApplicationObject clsAppObject,
             ZALDETIA.InventoryManager.ApplicationObject InvAppObject,
@@ -162,7 +162,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             m_iShipDateBufferDays = m_oSchedConfig.ShipDateBufferDays;
             m_bEnableChangeStartWarning = m_oSchedConfig.EnableChangeStartWarning;
 
-            m_oTrackDataAccess = new TrackingDataAccess(m_oBaseDataAccess.CalnovioConnectionString, m_oBaseDataAccess.CenterpointConnectionString, m_oBaseDataAccess.InventoryConnectionString, m_oBaseDataAccess.FENMEROConnectionString, m_oSchedConfig.ResolutionHeight, m_oSchedConfig.ResolutionWidth, m_oSchedConfig.UseFENMEROSchema, m_oSchedConfig.CommandTimeOut, m_oSchedConfig.SwitchToLatestCenterpointDBSchemaVersion, clsAppObject.User, m_oSchedConfig.DealerSystem);
+            m_oTrackDataAccess = new TrackingDataAccess(m_oBaseDataAccess.FENMEROConnectionString, m_oSchedConfig.ResolutionHeight, m_oSchedConfig.ResolutionWidth, m_oSchedConfig.CommandTimeOut, clsAppObject.User, m_oSchedConfig.DealerSystem);
 
             // Decides whether a ship date warning can be confirmed or only blocks.
             m_bOverrideStartDateCheck = BaseDataAccess.GetUserSecurity(m_clsAppObject.User, "MPScheduleCanOverrideStartDateCheck");
@@ -377,14 +377,14 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 ZALDETIA.TrackingShared.WorkOrder wo = null;    //Restricting the chart will not work if primary selection was WO level.  Can Currently change Start from View dialog
 
                 this.Cursor = Cursors.WaitCursor;
-                List<string> alScheds = new List<string>();
+                List<int> alScheds = new List<int>();
 
 
                 //The list of assemblies is populated  on three different variations. Get it once
                 for (int i = 0; i < alViewItems.Count; i++)
                 {
                     ZALDETIA.View.AssemblyToScheduleViewTag tag = (ZALDETIA.View.AssemblyToScheduleViewTag)alViewItems[i];
-                    alAssmSeqIDs.Add(tag.SequenceID);
+                    alAssmSeqIDs.Add(Convert.ToInt32(tag.SequenceID));
                     alScheds.Add(m_oCurrentMasterSchedule.ScheduleID);
                 }
 
@@ -418,7 +418,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 {
                     // This option charts every assembly of the listed work orders, so the
                     // selected-assembly list is not used.
-                    InitWorkOrderCalendar(wo, m_oTrackDataAccess.GetAssemblyStartDateDetailsForMultipleWorkOrders(alWorkOrderIDs));
+                    InitWorkOrderCalendar(wo, m_oTrackDataAccess.GetAssemblyStartDateDetailsForMultipleWorkOrders(alWorkOrderIDs.ConvertAll(Convert.ToInt32)));
                 }
 
                 this.Cursor = Cursors.Default;
@@ -436,11 +436,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             {
                 // Exclusion dates are fetched for the whole date range so the chart can skip
                 // non-working days.
-                ctlWorkOrderAssembliesChart1.Initialize(wo, StartDateDetails, m_oBaseDataAccess.GetExclusionDates(DateTime.MinValue,DateTime.MaxValue), true);
+                ctlWorkOrderAssembliesChart1.Initialize(StartDateDetails, m_oTrackDataAccess.GetExclusionDates(DateTime.MinValue,DateTime.MaxValue), null, true, false);
             }
             else
             {
-                ctlWorkOrderAssembliesChart1.Initialize(wo, StartDateDetails, true);
+                ctlWorkOrderAssembliesChart1.Initialize(StartDateDetails, true, false);
             }
         }
 
@@ -680,7 +680,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
                         foreach (AssemblySequenceArray array in m_oChildAssemblies)
                         {
-                            ZALDETIA.CommonLibrary.Scheduling.WorkOrder wo = this.m_oBaseDataAccess.GetWorkOrderByWorkOrderID(array.WorkOrderID);
+                            ZALDETIA.CommonLibrary.Scheduling.WorkOrder wo = this.m_oBaseDataAccess.GetWorkOrderByWorkOrderID(array.WorkOrderID.ToString());
                             DateTime dtPlanShip = wo.PlanShipDate;
                             if (wo.PlanShipDate != DateTime.MinValue && wo.PlanShipDate != DateTime.MaxValue)
                             {

@@ -531,7 +531,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
                 //Populate shift
                 cbxShift.Items.Clear();
-                for (int i=0; i<((ArrayList)m_alIntShifts).Count; i++)
+                for (int i=0; i<m_alIntShifts.Count; i++)
                 {
                     NameInt shift = m_alIntShifts[i];
                     cbxShift.Items.Add(shift.Name);
@@ -864,7 +864,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 {
                     // Guarded because SelectedIndex is -1 when there are no shifts, and indexing
                     // with it would throw.
-                    if (((ArrayList)m_alIntShifts).Count > 0)
+                    if (m_alIntShifts.Count > 0)
                         m_oIntShift = m_alIntShifts[cbxShift.SelectedIndex];
                 }
                 else
@@ -921,7 +921,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 		/// <param name="FromItemID">LinkFromJobID</param>
 		/// <param name="ToItemID">LinkToJobID</param>
 		/// <returns></returns>
-		private bool CheckOnLinkToReportListGroupList(ZALDETIA.CommonLibrary.Utility.ScheduleLinkType oScheduleLinkType, string FromItemID, string ToItemID)
+		private bool CheckOnLinkToReportListGroupList(ScheduleLinkType oScheduleLinkType, string FromItemID, string ToItemID)
 		{
 			bool Result = false;
 			// A null or empty link list means no items are linked.
@@ -938,7 +938,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 							// IDs are compared as strings with ordinal equality, so machine IDs
 							// must be turned into strings the same way on both sides; this class
 							// uses MachineID.ToString().
-							if (oLinkToReport.FromItemID == FromItemID && oLinkToReport.ToItemID == ToItemID)
+							if (oLinkToReport.FromItemID.ToString() == FromItemID && oLinkToReport.ToItemID.ToString() == ToItemID)
 							{
 								Result = true;
 								break;
@@ -963,7 +963,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 		{
 			// m_SkipAction is true while a "Select All" row drives MarkAllItems, so linked rows in
 			// the same list are not touched a second time while the whole list is being set.
-			if (oScheduleLinkType == ScheduleLinkType.Paperwork && !m_SkipAction)
+			if (oScheduleLinkType == ScheduleLinkType.PaperWork && !m_SkipAction)
 			{
 				for(int i = 1; i < lvPaperworks.Items.Count; i++)
 				{
@@ -976,7 +976,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 						// Links in the same list are matched from the clicked item to the other
 						// item; links into another list are matched from that list's item to the
 						// clicked item.
-						if (CheckOnLinkToReportListGroupList(ScheduleLinkType.Paperwork, ItemID, activeReport.ID))
+						if (CheckOnLinkToReportListGroupList(ScheduleLinkType.PaperWork, ItemID, activeReport.ID))
 						{
 							lvi.Checked = Checked;
 						}
@@ -999,7 +999,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 					}
 				}
 			}
-			if (oScheduleLinkType == ScheduleLinkType.Labels && !m_SkipAction)
+			if (oScheduleLinkType == ScheduleLinkType.Label && !m_SkipAction)
 			{
 				for(int i = 1; i < lvLabels.Items.Count; i++)
 				{
@@ -1008,7 +1008,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
 					if (ItemID != Labels.ID)//if Same item it should skip this time
 					{
-						if (CheckOnLinkToReportListGroupList(ScheduleLinkType.Labels, ItemID, Labels.ID))
+						if (CheckOnLinkToReportListGroupList(ScheduleLinkType.Label, ItemID, Labels.ID))
 						{
 							lvi.Checked = Checked;
 						}
@@ -1034,14 +1034,14 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
 			// These cross-list loops flip the linked row's current state instead of setting it to
 			// Checked, so a linked row that is already in the target state ends up the other way.
-			if (oScheduleLinkType == ScheduleLinkType.Machine||oScheduleLinkType == ScheduleLinkType.Labels||oScheduleLinkType == ScheduleLinkType.CutList)
+			if (oScheduleLinkType == ScheduleLinkType.Machine||oScheduleLinkType == ScheduleLinkType.Label||oScheduleLinkType == ScheduleLinkType.CutList)
 			{
 				for(int i = 1; i < lvPaperworks.Items.Count; i++)
 				{
 					ListViewItem lvi = lvPaperworks.Items[i];
 					IActiveReport activeReport = (IActiveReport)lvi.Tag;
 
-					if (CheckOnLinkToReportListGroupList(ScheduleLinkType.Paperwork, activeReport.ID, ItemID))
+					if (CheckOnLinkToReportListGroupList(ScheduleLinkType.PaperWork, activeReport.ID, ItemID))
 					{
 						if (lvi.Checked == false)
 						{
@@ -1056,7 +1056,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
 			}			
 
-			if (oScheduleLinkType == ScheduleLinkType.Paperwork || oScheduleLinkType == ScheduleLinkType.Labels||oScheduleLinkType == ScheduleLinkType.CutList)
+			if (oScheduleLinkType == ScheduleLinkType.PaperWork || oScheduleLinkType == ScheduleLinkType.Label||oScheduleLinkType == ScheduleLinkType.CutList)
 			{
 				for(int i = 1; i < lvMachines.Items.Count; i++)
 				{
@@ -1078,14 +1078,14 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 				}
 
 			}
-			if (oScheduleLinkType == ScheduleLinkType.Machine|| oScheduleLinkType == ScheduleLinkType.Paperwork  || oScheduleLinkType == ScheduleLinkType.CutList)
+			if (oScheduleLinkType == ScheduleLinkType.Machine|| oScheduleLinkType == ScheduleLinkType.PaperWork  || oScheduleLinkType == ScheduleLinkType.CutList)
 			{
 				for(int i = 1; i < lvLabels.Items.Count; i++)
 				{
 					ListViewItem lvi = lvLabels.Items[i];
 					IActiveReport labels = (IActiveReport)lvi.Tag;
 
-					if (CheckOnLinkToReportListGroupList(ScheduleLinkType.Labels, labels.ID, ItemID))
+					if (CheckOnLinkToReportListGroupList(ScheduleLinkType.Label, labels.ID, ItemID))
 					{
 						if (lvi.Checked == false)
 						{
@@ -1099,7 +1099,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 				}
 
 			}
-			if (oScheduleLinkType == ScheduleLinkType.Machine || oScheduleLinkType == ScheduleLinkType.Labels|| oScheduleLinkType == ScheduleLinkType.Paperwork)
+			if (oScheduleLinkType == ScheduleLinkType.Machine || oScheduleLinkType == ScheduleLinkType.Label|| oScheduleLinkType == ScheduleLinkType.PaperWork)
 			{
 				for(int i = 1; i < lvCutList.Items.Count; i++)
 				{
@@ -1158,7 +1158,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 						}
 					}
 				}
-				if (oScheduleLinkType == ScheduleLinkType.Paperwork)
+				if (oScheduleLinkType == ScheduleLinkType.PaperWork)
 				{
 					for(int i = 1; i < lvPaperworks.Items.Count; i++)
 					{
@@ -1173,7 +1173,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 						}
 					}
 				}
-				if (oScheduleLinkType == ScheduleLinkType.Labels)
+				if (oScheduleLinkType == ScheduleLinkType.Label)
 				{
 					for(int i = 1; i < lvLabels.Items.Count; i++)
 					{
@@ -1237,11 +1237,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 				{
 					if (e.NewValue == CheckState.Checked)
 					{
-						CheckAuto(true, e.Index, ScheduleLinkType.Paperwork);
+						CheckAuto(true, e.Index, ScheduleLinkType.PaperWork);
 					}
 					else
 					{
-						CheckAuto(false, e.Index, ScheduleLinkType.Paperwork);
+						CheckAuto(false, e.Index, ScheduleLinkType.PaperWork);
 					}
 				}
 			}
@@ -1299,11 +1299,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 				{
 					if (e.NewValue == CheckState.Checked)
 					{
-						CheckAuto(true, e.Index, ScheduleLinkType.Labels);
+						CheckAuto(true, e.Index, ScheduleLinkType.Label);
 					}
 					else
 					{
-						CheckAuto(false, e.Index, ScheduleLinkType.Labels);
+						CheckAuto(false, e.Index, ScheduleLinkType.Label);
 					}
 				}
 			}

@@ -66,7 +66,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 						// A per-machine view is used only when the machine has a real view id and
 						// the current schedule has no lineal optimization. The same test chooses
 						// the view in OutputMachineFiles.
-						oMachineIntegration.UseView = oM.ViewID != Guid.Empty.ToString() && oM.ViewID != "0" && !m_oCurrentMasterSchedule.HasLinealOptimization;
+						oMachineIntegration.UseView = oM.ViewID.ToString() != Guid.Empty.ToString() && oM.ViewID.ToString() != "0" && !m_oCurrentMasterSchedule.HasLinealOptimization;
 						oMachineIntegration.CurrentViewType = m_eCurrentViewType;
 						// for the CNC integration, the outputs are handled elsewhere
 						// so this clause must exist here; do not remove it
@@ -89,7 +89,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 					{
 						oMachineIntegration.DataAccess = m_oDataAccess;
 						oMachineIntegration.ConfigXML = m_oConfig.GetLoadedXML("MachineIntegrationParams");
-						oMachineIntegration.UseView = oM.ViewID != Guid.Empty.ToString() && oM.ViewID != "0" && !m_oCurrentMasterSchedule.HasLinealOptimization;
+						oMachineIntegration.UseView = oM.ViewID.ToString() != Guid.Empty.ToString() && oM.ViewID.ToString() != "0" && !m_oCurrentMasterSchedule.HasLinealOptimization;
 						oMachineIntegration.CurrentViewType = m_eCurrentViewType;
 						// for the CNC integration, the outputs are handled elsewhere
 						// so this clause must exist here; do not remove it
@@ -163,13 +163,13 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 				// leaves the shared list untouched.
 				origSeqStrings = (ArrayList) seqStrings.Clone();
 				MachineSchedule oMS = (MachineSchedule) alSelectedMachines[i];
-				if(oMS.ViewID != Guid.Empty.ToString() && oMS.ViewID != "0" && 
+				if(oMS.ViewID.ToString() != Guid.Empty.ToString() && oMS.ViewID.ToString() != "0" && 
 					!m_oCurrentMasterSchedule.HasLinealOptimization)
 				{
 					IView view2 = null;
-					if(oMS.ViewID != Guid.Empty.ToString() && oMS.ViewID != "0")
+					if(oMS.ViewID.ToString() != Guid.Empty.ToString() && oMS.ViewID.ToString() != "0")
 					{
-						view2 = m_oDataAccess.GetView(oMS.ViewID);
+						view2 = m_oDataAccess.GetView(oMS.ViewID.ToString());
 					}
 					if(view2 == null)
 						view2 = view;
@@ -730,7 +730,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
 		#endregion
 
-		private MasterSchedule GetMasterSchedule(string scheduleID)
+		private MasterSchedule GetMasterSchedule(int scheduleID)
 		{
 			MasterSchedule mSchedule = null;
 			for(int i = 0;i < m_alMasterSchedules.Count;i++)
@@ -749,7 +749,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 		/// Returns true when the schedule has no binning plug-in configured or the object cannot be
 		/// created, so a caller goes on as if binning succeeded.
 		/// </summary>
-		private bool RunBinLogic(string scheduleID, ArrayList items)
+		private bool RunBinLogic(int scheduleID, ArrayList items)
 		{
 			bool run = false;
 			MasterSchedule schedule = GetMasterSchedule(scheduleID);
@@ -777,7 +777,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         /// <summary>
         /// Same as RunBinLogic, except that it calls CreateBinsPMS on the plug-in.
         /// </summary>
-        private bool RunBinLogicPMS(string scheduleID, ArrayList items)
+        private bool RunBinLogicPMS(int scheduleID, ArrayList items)
         {
             bool run = false;
             MasterSchedule schedule = GetMasterSchedule(scheduleID);

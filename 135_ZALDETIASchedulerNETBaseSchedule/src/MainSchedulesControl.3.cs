@@ -25,7 +25,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 		/// machine and CNC files, and saves timing data. It returns false if the dialog is
 		/// cancelled or an exception is caught.
 		/// </summary>
-		private bool DoReleaseToWIPNew(IView view, ArrayList viewTagItems, AssemblyStatus assemblyStatus, ViewTypes viewType, string scheduleID, ScheduleTypes oScheduleTypes)
+		private bool DoReleaseToWIPNew(IView view, ArrayList viewTagItems, AssemblyStatus assemblyStatus, ViewTypes viewType, int scheduleID, ScheduleTypes oScheduleTypes)
 		{
             bool bSucceeded = false;
             bool bCNC = false;
@@ -225,7 +225,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                 oPerSavePaperForm.StartDate = DateTime.Now;
                                 // Reports are printed with status WIP, not with the assemblyStatus
                                 // argument.
-                                PrintReleaseReports(view, AssemblyStatus.WIP, arOCR, arLFile, arCutList, (ArrayList)viewTagIDs, oBatch, m_oCurrentMasterSchedule.ScheduleID, oScheduleTypes, m_oCurrentMasterSchedule.Name, sViewFilterIDs);
+                                PrintReleaseReports(view, AssemblyStatus.WIP, arOCR, arLFile, arCutList, (ArrayList)viewTagIDs, oBatch, m_oCurrentMasterSchedule.ScheduleID.ToString(), oScheduleTypes, m_oCurrentMasterSchedule.Name, sViewFilterIDs);
                                 oPerSavePaperForm.EndDate = DateTime.Now;
                             }
                         
@@ -266,7 +266,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                 // An empty string is passed as the index argument for a single
                                 // schedule. The related-schedules path passes the schedule's loop
                                 // index instead.
-                                OutputMachineFiles(view, arMFile, oBatch.ID, string.Empty, m_oCurrentMasterSchedule.ScheduleID, oScheduleTypes, sViewFilterIDs);
+                                OutputMachineFiles(view, arMFile, oBatch.ID, string.Empty, m_oCurrentMasterSchedule.ScheduleID.ToString(), oScheduleTypes, sViewFilterIDs);
                                 oPerUpdateMIntegration.EndDate = DateTime.Now;
                             }
 
@@ -368,7 +368,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         /// schedule gets its own paperwork, label, cut list and machine output, based on that
         /// schedule's index in the dialog.
         /// </summary>
-        private bool DoReleaseToWIPRelatedSchedules(MasterScheduleList RelatedSched, IView view, ArrayList viewTagItems, AssemblyStatus assemblyStatus, ViewTypes viewType, string scheduleID)
+        private bool DoReleaseToWIPRelatedSchedules(MasterScheduleList RelatedSched, IView view, ArrayList viewTagItems, AssemblyStatus assemblyStatus, ViewTypes viewType, int scheduleID)
         {
             bool bSucceeded = false;
            string sViewFilterIDs = "";
@@ -428,7 +428,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
                     // The work order grouping is taken from the first schedule in the list and
                     // applies to all of them. An empty list leaves it as an empty string.
-                    if (((ArrayList)oMasterScheduleAssemblyList).Count > 0)
+                    if (((MasterScheduleAssemblyList)oMasterScheduleAssemblyList).Count > 0)
                     {
                         WOGrp = ((MasterScheduleAssemblyList)oMasterScheduleAssemblyList)[0].MasterScheduleObj.GroupingAssemblyInstruction;
                     }
@@ -477,13 +477,13 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                             Guid.Empty.ToString());
                     }
 
-                    for (int i = 0; i < ((ArrayList)oMasterScheduleAssemblyList).Count; i++)
+                    for (int i = 0; i < ((MasterScheduleAssemblyList)oMasterScheduleAssemblyList).Count; i++)
                     {
                         
-                        MasterScheduleAssembly MSA = ((MasterScheduleAssemblyList)((ArrayList)oMasterScheduleAssemblyList))[i];
+                        MasterScheduleAssembly MSA = ((MasterScheduleAssemblyList)oMasterScheduleAssemblyList)[i];
                         MasterSchedule oMasterSched = MSA.MasterScheduleObj;
 
-                        ArrayList SequencesOfePMSs = (ArrayList)MSA.AssemblySequencesObj;                      
+                        ArrayList SequencesOfePMSs = new ArrayList(MSA.AssemblySequencesObj);                      
 
                         // Whether work order sorting applies is decided by the first schedule
                         // alone.
@@ -558,7 +558,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
                                 if (MSA.BatchObj != null)
                                 {
-                                    oBatchRelated.ID = MSA.BatchObj.ID;
+                                    oBatchRelated.ID = MSA.BatchObj.ID.ToString();
                                     oBatchRelated.Name = MSA.BatchObj.Name;
                                     oBatchRelated.StartDate = MSA.BatchObj.StartDate;
                                     oBatchRelated.Notes = MSA.BatchObj.Notes;
@@ -593,9 +593,9 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                 {
 
                                     // Use selected views for each schedule
-                                    ViewTypes currentViewType = oMasterSched.ScheduleType;
+                                    ViewTypes currentViewType = oMasterSched.ScheduleType == ScheduleTypes.Assembly ? ViewTypes.Assembly : ViewTypes.WorkOrder;
                                     IView selectedView = null;
-                                    IView viewSelectedPref = this.GetViewPreferenceRelatedSchedule(oMasterSched.ScheduleID, currentViewType);
+                                    IView viewSelectedPref = this.GetViewPreferenceRelatedSchedule(oMasterSched.ScheduleID.ToString(), currentViewType);
                                     
                                     // The view is chosen in this order: the saved preference, then
                                     // the schedule's default view, then a generated default for
@@ -603,8 +603,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                     // count as "no view" to cover both schemas.
                                     if (viewSelectedPref != null && viewSelectedPref.ID != Guid.Empty.ToString() && viewSelectedPref.ID != "0")
                                         selectedView = viewSelectedPref;
-                                    else if (oMasterSched.DefaultViewID != Guid.Empty.ToString() && oMasterSched.DefaultViewID != "0")
-                                        selectedView = this.m_oDataAccess.GetView(oMasterSched.DefaultViewID);
+                                    else if (oMasterSched.DefaultViewID.ToString() != Guid.Empty.ToString() && oMasterSched.DefaultViewID.ToString() != "0")
+                                        selectedView = this.m_oDataAccess.GetView(oMasterSched.DefaultViewID.ToString());
                                     else if (currentViewType.ToString() == "Assembly")
                                         selectedView = ZALDETIA.View.AssemblyView.GenerateDefaultView(m_oConfig.UseFENMEROSchema);
                                     else
@@ -633,7 +633,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                         oPerSavePaperForm1.StartDate = DateTime.Now;
                                         PrintReleaseReportsRelatedSchedule(selectedView,
                                             assemblyStatus, arOCR, arLFile, arCutList, oBatchRelated, aseqIds,
-                                             oMasterSched.ScheduleID, oWOSort, ApplyWOSort, WOGrp, ScheduleTypes.ScheduleType, oMasterSched.Name, sViewFilterIDs);
+                                             oMasterSched.ScheduleID.ToString(), oWOSort, ApplyWOSort, WOGrp, ScheduleTypes.ScheduleType, oMasterSched.Name, sViewFilterIDs);
                                         oPerSavePaperForm1.EndDate = DateTime.Now;
                                     }
 
@@ -683,7 +683,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                         }
                                     
                                         // End of CNC interface
-                                        this.OutputMachineFiles(selectedView, arMFile, oBatchRelated.ID, i.ToString(), oMasterSched.ScheduleID, oMasterSched.ScheduleType, sViewFilterIDs);
+                                        this.OutputMachineFiles(selectedView, arMFile, oBatchRelated.ID, i.ToString(), oMasterSched.ScheduleID.ToString(), oMasterSched.ScheduleType, sViewFilterIDs);
                                         oPerUpdateMIntegration1.EndDate = DateTime.Now;
                                     }
                                 }

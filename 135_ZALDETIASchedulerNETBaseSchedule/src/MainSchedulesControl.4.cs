@@ -16,19 +16,6 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         /// </summary>
         private System.ComponentModel.IContainer components = null;
 
-        /// <summary> 
-        /// Clean up any resources being used.
-        /// </summary>
-        /// <param name="disposing">true if managed resources should be disposed; otherwise, false.</param>
-        protected override void Dispose(bool disposing)
-        {
-            if (disposing && (components != null))
-            {
-                components.Dispose();
-            }
-            base.Dispose(disposing);
-        }
-
         #region Component Designer generated code
 
         /// <summary> 
@@ -766,14 +753,14 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                             foreach (IViewTag oVT in items)
                             {
                                 oWO = new WorkOrder();
-                                oWO.WorkOrderID = oVT.WorkOrderID;
+                                oWO.WorkOrderID = int.Parse(oVT.WorkOrderID);
                                 oAffectedOrders.Add(oWO);
                             }
                             // Runs before UpdateDateValueFromData, so the lookup still sees the
                             // ship dates as they stood before this change. Moving it after the
                             // update would compare against the new values.
                             WorkOrderList oShipDateOrders = m_oDataAccess.GetWorkOrdersWithChangedShipDate(oAffectedOrders, oForm.CompletionDate,
-                                ShipDateCheckTypes.PlannedShipDate);
+                                (int)ShipDateCheckTypes.PlannedShipDate);
 
                             m_oDataAccess.SendWorkOrdersToShipDateComQueue(oShipDateOrders, oForm.CommunicationNotes);
                         }

@@ -22,9 +22,9 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 		{
 			// Nothing happens without a filter handler or with an empty view, so no dialog is
 			// shown and no search runs.
-			if (bm != null && oView.Count > 0)
+			if (ViewEditFilter != null && oView.Count > 0)
 			{
-				bm.Invoke(oView, ref Button);
+				ViewEditFilter.Invoke(oView, ref Button);
 				// The handler writes the dialog outcome back through the ref byte, and only 1
 				// starts a search.
 				if (Button == (byte)1) //user hit okay, let's search
@@ -383,7 +383,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			}
 		}
 
-		private bool GetAssemblySequenceBySalesOrder(System.Collections.ArrayList items, ref string SO, string ScheduleId, AssemblyStatus oAssemblyStatus)
+		private bool GetAssemblySequenceBySalesOrder(System.Collections.ArrayList items, ref string SO, int ScheduleId, AssemblyStatus oAssemblyStatus)
 		{
 			bool fields = false;
 			ArrayList Selected = items;
@@ -431,7 +431,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			return fields;
 		}
 
-		private void MultiSelectRelated(ref System.Collections.ArrayList items, string ScheduleId, AssemblyStatus oAssemblyStatus)
+		private void MultiSelectRelated(ref System.Collections.ArrayList items, int ScheduleId, AssemblyStatus oAssemblyStatus)
 		{
 			if (m_oConfig.ReleaseRelatedWOBySO == true)
 			{
@@ -550,7 +550,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			}
 		}
 
-		private bool ShowInventoryWarnings(System.Collections.ArrayList items, string MasterScheduleID)
+		private bool ShowInventoryWarnings(System.Collections.ArrayList items, int MasterScheduleID)
 		{
 			DialogResult dlgResult = System.Windows.Forms.DialogResult.OK;
 			if (items.Count > 0)
@@ -571,7 +571,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 						AssemblySequenceList asyncList = m_oDataAccess.GetAssemblySequence(tag.Number, MasterScheduleID);
 						foreach (AssemblySequence async in asyncList)
 						{
-							selectedAssemblyInstanceIDs.Add(async.AssemblySequenceID);
+							selectedAssemblyInstanceIDs.Add(async.AssemblySequenceID.ToString());
 						}
 					}
 					else
@@ -702,7 +702,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 		}
 
 		private bool ReleaseToComplete(System.Collections.ArrayList SequenceIDs, ScheduleTypes oScheduleTypes,
-			string ScheduleID, bool RefreshOnSuccess)
+			int ScheduleID, bool RefreshOnSuccess)
 		{
 			bool complete = false;
 			complete = m_oDataAccess.ReleaseScheduleToComplete(SequenceIDs,
@@ -814,8 +814,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 				if (scheduleType == ScheduleTypes.ScheduleProduction)
 				{
 					// Report.txt is looked up in the folder holding the BaseDataAccess assembly.
-					string path = typeof(BaseDataAccess).Assembly.Location.Substring(0,
-						typeof(BaseDataAccess).Assembly.Location.LastIndexOf("\\")) + @"\Report.txt";
+					string path = Path.GetDirectoryName(typeof(BaseDataAccess).Assembly.Location) + @"\Report.txt";
 					if (this.m_oConfig.ShowReportOnBelowReorderPoint)
 					{
 						if (File.Exists(path))

@@ -76,7 +76,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 				// The file sits beside the assembly, not in the working directory, so a save
 				// dialog that changes the current directory does not move it.
 				string path = typeof(MainSchedulesControl).Assembly.Location;
-				sFilePath = path.Substring(0, path.LastIndexOf("\\")) + "\\"
+				sFilePath = Path.GetDirectoryName(path) + "\\"
 					+ System.Guid.NewGuid().ToString() + ".xml";
 
 				Guid oGuidEmpty = Guid.Empty;
@@ -85,7 +85,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 				string sScheduleID = oGuidEmpty.ToString();
 
 				if ( m_oCurrentMasterSchedule != null)
-					sScheduleID = m_oCurrentMasterSchedule.ScheduleID;
+					sScheduleID = m_oCurrentMasterSchedule.ScheduleID.ToString();
 
 				ArrayList alTagStrings= new ArrayList();
 
@@ -135,7 +135,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 									string.Empty, false);
 							else
 								DoRefreshViewRelatedSchedule(oIViewTmp,alTagStrings, sScheduleID, string.Empty,
-									ZALDETIA.CommonLibrary.ScheduleTypes.AssemblySchedule, sQueryFilterIDs);
+									ScheduleTypes.AssemblySchedule, sQueryFilterIDs);
 						}
 
 					}
@@ -145,7 +145,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 							m_oDataAccess.GetWorkOrderViewItemsFromBatch(oIViewTmp, alTagStrings,false);
 						else
 							DoRefreshViewRelatedSchedule(oIViewTmp,alTagStrings, sScheduleID, string.Empty,
-								ZALDETIA.CommonLibrary.ScheduleTypes.WorkOrderSchedule, sQueryFilterIDs);
+								ScheduleTypes.WorkOrderSchedule, sQueryFilterIDs);
 					}
 				}
 				else
@@ -153,7 +153,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 					// With no master schedule, the default view is filled against the empty
 					// schedule type.
 					DoRefreshViewRelatedSchedule(oIViewTmp,alTagStrings, sScheduleID, string.Empty,
-						ZALDETIA.CommonLibrary.ScheduleTypes.Empty_Master_Schedule, sQueryFilterIDs);
+						ScheduleTypes.Empty_Master_Schedule, sQueryFilterIDs);
 				}
 
 				string sXml="";
@@ -209,7 +209,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 		/// <returns></returns>
 		private string GetPathFile( int Type, ZALDETIA.CommonLibrary.IActiveReport oIActiveReport)
 		{
-			return GetDataFromView( Type, oIActiveReport.ViewID, null);
+			return GetDataFromView( Type, oIActiveReport.ViewID.ToString(), null);
 		}
 
 		/// <summary>
@@ -664,7 +664,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 					m_oCurrentMasterSchedule = oMasterSchedule;
 
 					m_oView = null;
-					m_eCurrentViewType = m_oCurrentMasterSchedule.ScheduleType;
+					m_eCurrentViewType = m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.Assembly ? ViewTypes.Assembly : ViewTypes.WorkOrder;
 					SetViewType();
 					
 					tvSchedules.BeginUpdate();
@@ -700,8 +700,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
 				// This relies on m_oCurrentMasterSchedule, which is set above whenever a node is
 				// selected.
-				if ( bo != null)
-					bo("CalnoVio - Schedules - " + m_oCurrentMasterSchedule.Name);
+				if ( UpdateTitle != null)
+					UpdateTitle("CalnoVio - Schedules - " + m_oCurrentMasterSchedule.Name);
 			}
 		}
 
@@ -722,8 +722,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
 		private void OnSearchFilter( System.Object Object, ref byte Button)
 		{
-			if ( bn != null)
-				bn( Object, ref Button);
+			if ( SearchFilter != null)
+				SearchFilter( Object, ref Button);
 		}
 
 		private void OnLoadBalance(System.Collections.ArrayList items)

@@ -61,10 +61,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 					{
                         m_oView = oViewPref;
 					}
-					else if (m_oCurrentMasterSchedule.DefaultViewID != System.Guid.Empty.ToString()
-						&& m_oCurrentMasterSchedule.DefaultViewID != "0")
+					else if (m_oCurrentMasterSchedule.DefaultViewID.ToString() != System.Guid.Empty.ToString()
+						&& m_oCurrentMasterSchedule.DefaultViewID.ToString() != "0")
 					{
-						m_oView = m_oDataAccess.GetView(m_oCurrentMasterSchedule.DefaultViewID);
+						m_oView = m_oDataAccess.GetView(m_oCurrentMasterSchedule.DefaultViewID.ToString());
 					}
 					else if (m_oView == null)
 					{
@@ -143,7 +143,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			{
 				ExceptionHandler.ShowException(ex);
 			}
-			catch (ZALDETIA.DataAccess.NetworkException ex)
+			catch (NetworkException ex)
 			{
 				ExceptionHandler.ShowException(ex);
 			}
@@ -245,8 +245,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 				string scheduleID = "";
 				string viewID = System.Guid.Empty.ToString();
 
-				scheduleID = m_oCurrentMasterSchedule.ScheduleID;
-				viewID = m_oCurrentMasterSchedule.DefaultViewID;
+				scheduleID = m_oCurrentMasterSchedule.ScheduleID.ToString();
+				viewID = m_oCurrentMasterSchedule.DefaultViewID.ToString();
 
 				// A non-default view is shown under its own ID, while a default one is shown under
 				// the schedule's default view ID.
@@ -575,10 +575,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			{
 				SchedulerActiveReport oActiveReport = (SchedulerActiveReport)alSelectedPaperwork[i];
 				IView oView = null;
-				if (oActiveReport.ViewID != System.Guid.Empty.ToString()
-					&& oActiveReport.ViewID != "0")
+				if (oActiveReport.ViewID.ToString() != System.Guid.Empty.ToString()
+					&& oActiveReport.ViewID.ToString() != "0")
 				{
-					oView = m_oDataAccess.GetView(oActiveReport.ViewID);
+					oView = m_oDataAccess.GetView(oActiveReport.ViewID.ToString());
 				}
 
 				if (oView == null)
@@ -619,10 +619,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			{
 				SchedulerActiveReport oActiveReport = (SchedulerActiveReport)alSelectedCutList[i];
 				IView oView = null;
-				if (oActiveReport.ViewID != System.Guid.Empty.ToString()
-					&& oActiveReport.ViewID != "0")
+				if (oActiveReport.ViewID.ToString() != System.Guid.Empty.ToString()
+					&& oActiveReport.ViewID.ToString() != "0")
 				{
-					oView = m_oDataAccess.GetView(oActiveReport.ViewID);
+					oView = m_oDataAccess.GetView(oActiveReport.ViewID.ToString());
 				}
 
 				if (oView == null)
@@ -655,10 +655,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			{
 				SchedulerActiveReport oActiveReport = (SchedulerActiveReport)alSelectedLabels[i];
 				IView oView = null;
-				if (oActiveReport.ViewID != System.Guid.Empty.ToString()
-					&& oActiveReport.ViewID != "0")
+				if (oActiveReport.ViewID.ToString() != System.Guid.Empty.ToString()
+					&& oActiveReport.ViewID.ToString() != "0")
 				{
-					oView = m_oDataAccess.GetView(oActiveReport.ViewID);
+					oView = m_oDataAccess.GetView(oActiveReport.ViewID.ToString());
 				}
 
 				if (oView == null)
@@ -717,10 +717,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			{
 				SchedulerActiveReport oActiveReport = (SchedulerActiveReport)alSelectedPaperwork[i];
 				IView oView = null;
-				if (oActiveReport.ViewID != System.Guid.Empty.ToString()
-					&& oActiveReport.ViewID != "0")
+				if (oActiveReport.ViewID.ToString() != System.Guid.Empty.ToString()
+					&& oActiveReport.ViewID.ToString() != "0")
 				{
-					oView = m_oDataAccess.GetView(oActiveReport.ViewID);
+					oView = m_oDataAccess.GetView(oActiveReport.ViewID.ToString());
 				}
 
 				if (oView == null)
@@ -752,10 +752,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			{
 				SchedulerActiveReport oActiveReport = (SchedulerActiveReport)alSelectedCutList[i];
 				IView oView = null;
-				if (oActiveReport.ViewID != System.Guid.Empty.ToString()
-					&& oActiveReport.ViewID != "0")
+				if (oActiveReport.ViewID.ToString() != System.Guid.Empty.ToString()
+					&& oActiveReport.ViewID.ToString() != "0")
 				{
-					oView = m_oDataAccess.GetView(oActiveReport.ViewID);
+					oView = m_oDataAccess.GetView(oActiveReport.ViewID.ToString());
 				}
 
 				if (oView == null)
@@ -780,10 +780,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			{
 				SchedulerActiveReport oActiveReport = (SchedulerActiveReport)alSelectedLabels[i];
 				IView oView = null;
-				if (oActiveReport.ViewID != System.Guid.Empty.ToString()
-					&& oActiveReport.ViewID != "0")
+				if (oActiveReport.ViewID.ToString() != System.Guid.Empty.ToString()
+					&& oActiveReport.ViewID.ToString() != "0")
 				{
-					oView = m_oDataAccess.GetView(oActiveReport.ViewID);
+					oView = m_oDataAccess.GetView(oActiveReport.ViewID.ToString());
 				}
 				if (oView == null)
 					oView = view;
@@ -922,7 +922,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 				{
 					m_oCurrentMasterSchedule = oSelectedSchedule;
 					m_oView = null;
-					m_eCurrentViewType = m_oCurrentMasterSchedule.ScheduleType;
+					m_eCurrentViewType = m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.Assembly ? ViewTypes.Assembly : ViewTypes.WorkOrder;
 					SetViewType();
 					tvSchedules.BeginUpdate();
 
@@ -951,9 +951,9 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 					DoSearch();
 				}
 
-				if (bo != null)
+				if (UpdateTitle != null)
 				{
-					bo("CalnoVio - Schedules - " + m_oCurrentMasterSchedule.Name);
+					UpdateTitle("CalnoVio - Schedules - " + m_oCurrentMasterSchedule.Name);
 				}
 			}
 		}

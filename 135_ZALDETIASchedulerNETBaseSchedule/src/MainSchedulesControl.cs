@@ -65,48 +65,6 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 		private TreeNode m_oSelectedNode;
 		private System.Collections.ArrayList AssBatchOrders;
 
-		#region Controls
-		private PendingControl pendingControl1;
-		private WIPControl wipControl1;
-		private CompleteControl completeControl1;
-		private System.Windows.Forms.DateTimePicker dtEndDate;
-		private System.Windows.Forms.DateTimePicker dtStartDate;
-		private AllControl allControl1;
-		private System.Windows.Forms.ComboBox comboxBoxTypeDate;
-		private BatchControl ctlBatch;
-		private System.Windows.Forms.TabControl tabSchedules;
-		private System.Windows.Forms.TabPage tpPending;
-		private System.Windows.Forms.TabPage tpWIP;
-		private System.Windows.Forms.TabPage tpBatched;
-		private System.Windows.Forms.TabPage tpComplete;
-		private System.Windows.Forms.TabPage tpAll;
-		private System.Windows.Forms.SplitContainer splitContainer1;
-		private System.Windows.Forms.TreeView tvSchedules;
-		private System.Windows.Forms.GroupBox grpSchedules;
-		private System.Windows.Forms.GroupBox grpDateFilter;
-		private System.Windows.Forms.Label lblTo;
-		private System.Windows.Forms.Label lblFrom;
-		private System.Windows.Forms.ToolTip toolTip1;
-		private System.Windows.Forms.ToolStrip toolStripFilters;
-		private System.Windows.Forms.ToolStripButton btnFind;
-		private System.Windows.Forms.ToolStripButton btnRefresh;
-		private System.Windows.Forms.SplitContainer splitScheduleLegend;
-		private System.Windows.Forms.PictureBox picRush;
-		private System.Windows.Forms.Label lblRush;
-		private System.Windows.Forms.PictureBox picRework;
-		private System.Windows.Forms.PictureBox picRushRework;
-		private System.Windows.Forms.Label lblRework;
-		private System.Windows.Forms.Label lblRushRework;
-		private System.Windows.Forms.Label lblBlackExpl;
-		private System.Windows.Forms.Label lblBlack;
-		private System.Windows.Forms.Label lblBlueExplanation;
-		private System.Windows.Forms.Label lblBlue;
-		private System.Windows.Forms.Label lblYellow;
-		private System.Windows.Forms.Label lblYellowExpl;
-		private System.Windows.Forms.ToolStripButton btnLegend;
-		private System.ComponentModel.IContainer components;
-		#endregion
-
 		#region Constructors
         public MainSchedulesControl()
 		{
@@ -215,17 +173,17 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 		{
 		    if(m_bShowAll)
 			{
-				return this.allControl1.GetViewPreference(m_oCurrentMasterSchedule.ScheduleID, false);
+				return this.allControl1.GetViewPreference(m_oCurrentMasterSchedule.ScheduleID.ToString(), false);
 			}
 
 			switch(m_eCurrentStatusView)
 			{
                 case AssemblyStatus.Pending:
-					return this.pendingControl1.GetViewPreference(m_oCurrentMasterSchedule.ScheduleID, false);					
+					return this.pendingControl1.GetViewPreference(m_oCurrentMasterSchedule.ScheduleID.ToString(), false);					
                 case AssemblyStatus.WIP:
-					return this.wipControl1.GetViewPreference(m_oCurrentMasterSchedule.ScheduleID, false);					
+					return this.wipControl1.GetViewPreference(m_oCurrentMasterSchedule.ScheduleID.ToString(), false);					
                 case AssemblyStatus.Complete:
-					return this.completeControl1.GetViewPreference(m_oCurrentMasterSchedule.ScheduleID, false);
+					return this.completeControl1.GetViewPreference(m_oCurrentMasterSchedule.ScheduleID.ToString(), false);
 				default:
 					return null;
 			}
@@ -404,7 +362,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 								TreeNode oParent = new TreeNode();
 								oParent.Text = item.Name;
 								oParent.Tag = item;
-								oParent.Name = item.ScheduleID;
+								oParent.Name = item.ScheduleID.ToString();
 
 								MasterScheduleList oRelatedSchedules = m_oDataAccess.GetRelatedSchedulesCount(item.ScheduleID, m_clsAppObject.User.UserID.ToString());
 
@@ -415,7 +373,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 										TreeNode oChild = new TreeNode();
 										oChild.Text = oSchedule.Name;
 										oChild.Tag = oSchedule;
-										oChild.Name = oSchedule.ScheduleID;
+										oChild.Name = oSchedule.ScheduleID.ToString();
 
 										oParent.Nodes.Add(oChild);
 										oScheduleIDs.Add(oSchedule.ScheduleID);
@@ -467,7 +425,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 				{
 					tvSchedules.SelectedNode = tvSchedules.Nodes[0];
 					m_oCurrentMasterSchedule = (MasterSchedule)tvSchedules.SelectedNode.Tag;
-					m_eCurrentViewType = m_oCurrentMasterSchedule.ScheduleType;
+					m_eCurrentViewType = m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.Assembly ? ViewTypes.Assembly : ViewTypes.WorkOrder;
 
 					if (UpdateTitle != null)
 					{
@@ -574,9 +532,9 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 		/// from the batch tab for release. Nothing happens when no items or no machines are
 		/// selected, or the dialog is cancelled.
 		/// </summary>
-		private void RunMachines(bool FromWIP)
+		private void RunMachines(ScheduleControlSource FromWIP)
 		{
-            if (FromWIP)
+            if (FromWIP == ScheduleControlSource.FromWIP)
             {
 				IView oView = this.CreateViewWithSelectedItems();
 				if (oView.ViewItems.Count > 0)
@@ -645,7 +603,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 								oView1.ViewItems =Batchs[key]  ;
 							
 				
-							OutputMachineFiles(oView1, formMachines.SelectedMachines , key,  string.Empty, this.m_oCurrentMasterSchedule.ScheduleID, m_oCurrentMasterSchedule.ScheduleType,viewFilterID  );
+							OutputMachineFiles(oView1, formMachines.SelectedMachines , key,  string.Empty, this.m_oCurrentMasterSchedule.ScheduleID.ToString(), m_oCurrentMasterSchedule.ScheduleType,viewFilterID  );
 							
 							m_oDataAccess.PurgeViewFilterIDs(viewFilterID);
 						}

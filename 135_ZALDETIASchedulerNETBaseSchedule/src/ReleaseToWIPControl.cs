@@ -18,7 +18,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         #region "Form designer variable"
 
         private BaseDataAccess m_oDataAccess;
-        private ZALDETIA.Scheduler.Configuration.SchedulerConfiguration m_Config;
+        private SchedulerConfiguration m_Config;
         private string m_sScheduleID = "";
         private bool mSkipCheck = false;
         private LinkToReportListGroupList mLinkToReportListGroupList;
@@ -163,7 +163,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         /// </summary>
         private void CheckAllListView(string ItemID, ScheduleLinkType oScheduleLinkType, bool Checked)
         {
-            if (oScheduleLinkType == ScheduleLinkType.Paperwork)
+            if (oScheduleLinkType == ScheduleLinkType.PaperWork)
             {
                 // SkipAction on a tab turns off only the same-tab pass; the cross-tab passes
                 // further down run anyway.
@@ -178,7 +178,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         // is not overwritten.
                         if (ItemID != ActiveReport.ID)
                         {
-                            if (CheckOnLinkToReportListGroupList(ScheduleLinkType.Paperwork, ItemID, ActiveReport.ID))
+                            if (CheckOnLinkToReportListGroupList(ScheduleLinkType.PaperWork, ItemID, ActiveReport.ID))
                             {
                                 lvItem.Checked = Checked;
                             }
@@ -194,7 +194,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     for (int i = 0; i < machineRelease1.ListDetail.Items.Count; i++)
                     {
                         ListViewItem lvItem = machineRelease1.ListDetail.Items[i];
-                        ZALDETIA.CommonLibrary.Scheduling.MachineSchedule machineSchedule = (ZALDETIA.CommonLibrary.Scheduling.MachineSchedule)lvItem.Tag;
+                        MachineSchedule machineSchedule = (MachineSchedule)lvItem.Tag;
 
                         if (ItemID != machineSchedule.MachineID.ToString())
                         {
@@ -260,7 +260,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     // The direction is reversed here: the row in this tab is the link's FromItemID
                     // and the clicked item is the ToItemID, while the group is picked by this
                     // tab's link type.
-                    if (CheckOnLinkToReportListGroupList(ScheduleLinkType.Paperwork, ActiveReport.ID, ItemID))
+                    if (CheckOnLinkToReportListGroupList(ScheduleLinkType.PaperWork, ActiveReport.ID, ItemID))
                     {
                         if (lvItem.Checked == false)
                         {
@@ -275,7 +275,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             }
 
 
-            if (oScheduleLinkType == ScheduleLinkType.Paperwork || oScheduleLinkType == ScheduleLinkType.Label || oScheduleLinkType == ScheduleLinkType.CutList)
+            if (oScheduleLinkType == ScheduleLinkType.PaperWork || oScheduleLinkType == ScheduleLinkType.Label || oScheduleLinkType == ScheduleLinkType.CutList)
             {
                 for (int j = 0; j < machineRelease1.ListDetail.Items.Count; j++)
                 {
@@ -296,7 +296,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
             }
 
-            if (oScheduleLinkType == ScheduleLinkType.Machine || oScheduleLinkType == ScheduleLinkType.Paperwork || oScheduleLinkType == ScheduleLinkType.CutList)
+            if (oScheduleLinkType == ScheduleLinkType.Machine || oScheduleLinkType == ScheduleLinkType.PaperWork || oScheduleLinkType == ScheduleLinkType.CutList)
             {
                 for (int j = 0; j < labelRelease1.ListDetail.Items.Count; j++)
                 {
@@ -317,7 +317,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 }
             }
 
-            if (oScheduleLinkType == ScheduleLinkType.Machine || oScheduleLinkType == ScheduleLinkType.Label || oScheduleLinkType == ScheduleLinkType.Paperwork)
+            if (oScheduleLinkType == ScheduleLinkType.Machine || oScheduleLinkType == ScheduleLinkType.Label || oScheduleLinkType == ScheduleLinkType.PaperWork)
             {
                 for (int j = 0; j < cutlistRelease1.ListDetail.Items.Count; j++)
                 {
@@ -375,7 +375,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         }
                     }
 
-                    if (oScheduleLinkType == ScheduleLinkType.Paperwork)
+                    if (oScheduleLinkType == ScheduleLinkType.PaperWork)
                     {
                         for (int i = 0; i < paperworkRelease1.ListDetail.Items.Count; i++)
                         {
@@ -450,7 +450,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                         {
                             foreach (LinkToReport linkToReport in oLinkToReportListGroup.LinkToReportList)
                             {
-                                if (linkToReport.FromItemID == FromItemID && linkToReport.ToItemID == ToItemID)
+                                if (linkToReport.FromItemID.ToString() == FromItemID && linkToReport.ToItemID.ToString() == ToItemID)
                                 {
                                     bResult = true;
                                     break;
@@ -471,10 +471,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             {
                 if (e.NewValue == CheckState.Checked)
                 {
-                    CheckAuto(true, e.Index, ScheduleLinkType.Paperwork);
+                    CheckAuto(true, e.Index, ScheduleLinkType.PaperWork);
                 }
                 else
-                    CheckAuto(false, e.Index, ScheduleLinkType.Paperwork);
+                    CheckAuto(false, e.Index, ScheduleLinkType.PaperWork);
             }
         }
 
@@ -574,7 +574,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
             try
             {
-                oView = m_oDataAccess.GetView(oIActiveReport.ViewID);
+                oView = m_oDataAccess.GetView(oIActiveReport.ViewID.ToString());
 
                 // A report whose view ID does not resolve gets the default assembly or work-order
                 // view, depending on the view type this control was opened with.
@@ -590,7 +590,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 // A new Guid name for each call keeps report files that are built one after
                 // another from overwriting each other in the shared folder. Example:
                 // "...\\bin\\3f2a....xml".
-                DataSourceFile = FileExecute.Substring(0, FileExecute.LastIndexOf("\\")) + "\\" + Guid.NewGuid().ToString() + ".xml";
+                DataSourceFile = Path.GetDirectoryName(FileExecute) + "\\" + Guid.NewGuid().ToString() + ".xml";
 
 
                 ArrayList AssemblyIDs = new ArrayList();
@@ -752,9 +752,9 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
             for (int i = 0; i < m_alAssembly.Count; i++)
             {
-                ListViewItem newitem = listViewAssembly.Items.Add(((ZALDETIA.CommonLibrary.Scheduling.AssemblySequenceArray)m_alAssembly[i]).WorkOrderNumber.ToString());
-                newitem.SubItems.Add(((ZALDETIA.CommonLibrary.Scheduling.AssemblySequenceArray)m_alAssembly[i]).SequenceNumber.ToString());
-                newitem.SubItems.Add(((ZALDETIA.CommonLibrary.Scheduling.AssemblySequenceArray)m_alAssembly[i]).AssemblyStatus.ToString());
+                ListViewItem newitem = listViewAssembly.Items.Add(((AssemblySequenceArray)m_alAssembly[i]).WorkOrderNumber.ToString());
+                newitem.SubItems.Add(((AssemblySequenceArray)m_alAssembly[i]).SequenceNumber.ToString());
+                newitem.SubItems.Add(((AssemblySequenceArray)m_alAssembly[i]).AssemblyStatus.ToString());
             }
             listViewAssembly.EndUpdate();
         }

@@ -8,7 +8,6 @@ using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.CommonLibrary;
 
 using ZALDETIA.View;
-using ZALDETIA.Reporting;
 
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
@@ -60,9 +59,9 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
         #region Fields
 
-        private DataAccess.BaseDataAccess m_oDataAccess = null;
+        private BaseDataAccess m_oDataAccess = null;
 
-        private DataAccess.SchedulerConfiguration m_oConfig = null;
+        private SchedulerConfiguration m_oConfig = null;
 
         private bool m_bEditMode = false;
 
@@ -121,8 +120,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
         /// toolbar must be initialized before SetCompleteEnabled is applied to it.
         /// </summary>
         public void Initialize(ZALDETIA.ApplicationObject.clsApplicationObject ClsAppObject, 
-			DataAccess.BaseDataAccess oDataAccess, 
-			DataAccess.SchedulerConfiguration oConfig, bool editMode, 
+			BaseDataAccess oDataAccess, 
+			SchedulerConfiguration oConfig, bool editMode, 
 			ViewTypes viewType, ZALDETIA.InventoryManager.ApplicationObject InvAppObject)
         {
 			this.m_clsAppObject = ClsAppObject;
@@ -163,7 +162,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 			{
 				// The complete permission is read only when an application object is supplied;
 				// without one m_bbtnRelease stays false and the Complete button stays disabled.
-				this.m_bbtnRelease = DataAccess.BaseDataAccess.GetUserSecurity(this.m_clsAppObject.User, "MPSchReleaseWIPToComplete");
+				this.m_bbtnRelease = BaseDataAccess.GetUserSecurity(this.m_clsAppObject.User, "MPSchReleaseWIPToComplete");
 			}
 
 			// Applied again after the lookup so the toolbar shows the permission just read.
@@ -311,7 +310,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 		/// <summary>
 		/// FromWIP is forwarded as received from the toolbar.
 		/// </summary>
-		private void baseToolBarControl1_RunMachinesEvent(System.Boolean FromWIP)
+		private void baseToolBarControl1_RunMachinesEvent(ScheduleControlSource FromWIP)
 		{
 			if(this.RunMachinesEvent != null)
 			{

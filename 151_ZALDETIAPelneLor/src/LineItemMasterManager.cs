@@ -21,7 +21,7 @@ namespace ZALDETIA.PelneLor
 		/// Add a line item master to a quote (smart add for manufacturer lines)
 		/// </summary>
 		/// <returns></returns>
-		public bool Add(Guid QuoteID, clsLineItemMaster oIM, bool bIsManufacturer)
+		public bool Add(Guid QuoteID, clsLineItemMaster oIM, bool bIsManufacturer, ParadigmPlus.WebCommon.QuoteHashCodeTypeVersion quoteHashCodeTypeVersion)
 		{
 			Guid newQuoteHistoryID = Guid.Empty;
 			bool bRetVal = false;
@@ -40,13 +40,13 @@ namespace ZALDETIA.PelneLor
 						// Manufacturer groups go through the smart add with an empty history id;
 						// the non-manufacturer path instead loads the whole quote, appends the
 						// group and saves the quote again.
-						bRetVal = AddSmart(QuoteID, oIM, newQuoteHistoryID);
+						bRetVal = AddSmart(QuoteID, oIM, newQuoteHistoryID, null, quoteHashCodeTypeVersion);
 					} else {
-						clsQuotation quote = new clsQuotation();
-						quote.QuotationID = QuoteID;
-						oDA.LoadQuote(ref quote);
+						clsQuotation quote = oDA.LoadQuote(QuoteID);
+						// A quote that cannot be loaded is not saved.
+						if (quote == null) return false;
 						quote.AddLineItemMaster(oIM);
-						bRetVal = oDA.AddSmartQuote(quote, quote.PIT.gUserID, ref newQuoteHistoryID);
+						bRetVal = oDA.AddSmartQuote(quote, quote.PIT.gUserID, out newQuoteHistoryID);
 					}
 				} catch( Exception e1 ) {
 					// Every failure in this method ends here as a warning box and a false return,
@@ -71,14 +71,14 @@ namespace ZALDETIA.PelneLor
 		/// Smart load a line item master (add all lines that meet the manufacturer specific criteria)
 		/// </summary>
 		/// <returns></returns>
-		public bool AddSmart(Guid QuoteID, clsLineItemMaster oIM, Guid quoteHistoryID)
+		public bool AddSmart(Guid QuoteID, clsLineItemMaster oIM, Guid quoteHistoryID, DateTime? quoteLastModified = null, ParadigmPlus.WebCommon.QuoteHashCodeTypeVersion? quoteHashCodeTypeVersion = null)
 		{
 			bool bRetVal = false;
 			if (oDA != null) {
 				// Only the remote SQL access supports the smart add; with any other access nothing
 				// is written, yet the method still returns true.
 				if (oDA is ARemoteDataAccessSQL) {
-					((ARemoteDataAccessSQL)oDA).AddSmartLineItemMaster(QuoteID, oIM, quoteHistoryID);
+					((ARemoteDataAccessSQL)oDA).AddSmartLineItemMaster(QuoteID, oIM, quoteHistoryID, false, quoteLastModified, null, quoteHashCodeTypeVersion);
 				}
 				// True means only that a data access exists, not that lines were added.
 				bRetVal = true;
@@ -112,7 +112,8 @@ namespace ZALDETIA.PelneLor
 			bool bRetVal = false;
 			if (oDA != null)
 			{
-				bRetVal = oDA.LoadLineItemMaster(ref oIM, quoteID);
+				oIM = oDA.LoadLineItemMaster(oIM.LineItemMasterID, quoteID);
+				bRetVal = oIM != null;
 			}
 
 			return bRetVal;

@@ -6,9 +6,10 @@ using System.Linq;
 
 using ZALDETIA.IDataAccess;
 using ZALDETIA.LocalDataAccess;
-using ZALDETIA.CommonLibrary.SearchParameters;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary;
+// The save messages are the project's own, kept with 005's strings.
+using PelneLorResources = ApplicationObjectResources;
 
 namespace ZALDETIA.PelneLor
 {
@@ -77,12 +78,12 @@ namespace ZALDETIA.PelneLor
 				//Go through each error, look for stuff we need to handle
 				foreach (OutputError oe in dataAccess.OutputErrors)
 				{
-					// A reset is needed only when an error demands it and the quote is still in
-					// Processing, so the user can edit it again.
+					// A reset is needed only when an error demands it and the quote is a sold
+					// order, so the user can edit it again.
 					if (oe.forcesReset)
 					{
 						//if this quote is currently being processed, then we need to change its status so they can edit it again.  
-						if (quote.Status == QuoteStatus.Processing) 
+						if (quote.Status == QuoteStatus.Order_sold) 
 						{
 							resetQuoteToOpen = true;
 						}
@@ -105,9 +106,9 @@ namespace ZALDETIA.PelneLor
 				//set quote back to 'new'
 				if (resetQuoteToOpen)
 				{
-					// Processing goes back to Initial only after the message is shown, so the user
-					// reads the download advice before the status changes.
-					dataAccess.UpdateQuoteStatus(quote.QuotationID, QuoteStatus.Initial);
+					// The sold order goes back to a new quote only after the message is shown, so the
+					// user reads the download advice before the status changes.
+					dataAccess.UpdateQuoteStatus(quote.QuotationID, QuoteStatus.NewQuote);
 				}
 
 				//Empty the output error list
@@ -154,8 +155,9 @@ namespace ZALDETIA.PelneLor
 		/// </summary>
 		/// <param name="quote"></param>
 		/// <returns></returns>
-		public LoadQuoteStatus Load(ref clsQuotation quote, LineLoadingOptions loadingOptions, ref bool localFileNotFound)
+		public LoadQuoteStatus Load(Guid quoteId, out clsQuotation quote, LineLoadingOptions loadingOptions, ref bool localFileNotFound)
 		{
+			quote = null;
 			// A null options argument means defaults, so callers may pass null.
 			loadingOptions = loadingOptions ?? new LineLoadingOptions();
 
@@ -169,22 +171,22 @@ namespace ZALDETIA.PelneLor
 				{
 					// This takes the lock, or renews a lock the user already holds; only when it
 					// fails is the reason looked up.
-					if( oDA.LockQuoteOrContinueLock(quote.QuotationID, oDA.UserID) )
+					if( oDA.LockQuoteOrContinueLock(quoteId, oDA.UserID) )
 					{
 						success = true;
 					}
 					else
 					{
-						var reason = oDA.QuoteLocked(quote.QuotationID);
+						var reason = oDA.QuoteLocked(quoteId);
 						switch(reason)
 						{
-							case LockReason.Self:
+							case LockReason.LockedByCurrentUser:
 								retVal = LoadQuoteStatus.LockedByThisUser;
 								break;
-							case LockReason.Processing:
-							// Processing locks map to one status whether or not this user started
-							// the processing.
-							case LockReason.SelfProcessing:
+							case LockReason.LockedForProcessing:
+							// Processing locks map to one status whether or not the quote is also
+							// locked in the database.
+							case LockReason.LockedInDatabaseAndForProcessing:
 								retVal = LoadQuoteStatus.LockedForProcessing;
 								break;
 							// Any other reason, including ones added later, is reported as locked
@@ -204,19 +206,18 @@ namespace ZALDETIA.PelneLor
 
 				if (success)
 				{
-					bool loaded = false;
 					if (IsRunningLocally)
 					{
 						clsDataAccess da = (clsDataAccess)oDA;
                         // Only the local access honours the line and unit configuration options
                         // and can report a missing file; the remote load ignores them.
-                        loaded = da.LoadQuote(ref quote, !loadingOptions.LoadQuoteWithoutLines, loadingOptions.LoadUnitConfigurations, ref localFileNotFound);
+                        quote = da.LoadQuote(quoteId, !loadingOptions.LoadQuoteWithoutLines, loadingOptions.LoadUnitConfigurations, ref localFileNotFound);
 					}
 					else
 					{
-						loaded = oDA.LoadQuote(ref quote);
+						quote = oDA.LoadQuote(quoteId);
 					}
-					if (loaded)
+					if (quote != null)
 					{
 						retVal = LoadQuoteStatus.Success;
 					} 
@@ -241,7 +242,7 @@ namespace ZALDETIA.PelneLor
 					// them, not shown as part of the quote.
 					if (lineItemMaster.Deleted)
 					{
-						oQuote.LineItemMasterListToDelete.Add(lineItemMaster);
+						oQuote.AddLineItemMasterToDeleteList(lineItemMaster);
 					}
 					else
 					{

@@ -16,7 +16,11 @@ namespace WeltaRia
         // Named by 107 (NonConfiguredParts).
         LocalData = Local, RemoteData = Remote, TestMode = 10,
         // Named by the parts configurator (099): its catalogue in a local database file, on SQL Server, or in the extended repository.
-        LocalDBFile = Local, SQLServer = Remote, ExtendedRepository = 11
+        LocalDBFile = Local, SQLServer = Remote, ExtendedRepository = 11,
+        // Named by 059's window and door configurator (appended).
+        ADataAccess = Local,
+        None = 12,
+        Xml = Remote
  }
 
     /// <summary>
@@ -40,6 +44,15 @@ namespace WeltaRia
         UserCancelled = Cancel,
         // Named by the configurator's screens (132).
         FinishAndConfigure = 14,
-        FinishedConfigurator = 15
+        FinishedConfigurator = 15,
+        // Named by 059's window and door configurator (appended).
+        Canceled = Cancel,
+        SwitchConfigurator = SwitchConfigurators,
+        SwitchConfiguratorType = 16,
+        ReturnComplete = 17,
+        Save = 18,
+        Complete = 19,
+        OkButtonPressed = 20,
+        CancelButtonPressed = 21
 }
 }

@@ -377,7 +377,13 @@ namespace WeltaRia
         // Named by the line configurators (021: its default; 138: SQL CE; 107).
         eDALDefault = Access, SqlCe = 3, Data = 4,
         // Named by the parts configurator (099): none set yet.
-        None = 5 }
+        None = 5,
+        // Named by 059's window and door configurator (appended).
+        LocalAssembly = CodeBase,
+        LocalDatabase = SQLite,
+        // Named by 073's unit test run: none chosen yet, the data compiled into the PK DLL, and the cross-reference .mdb.
+        Local_Unknown = None, PKDLL = CodeBase, CrossReferenceMDB = Access
+ }
 
     /// <summary>
     /// Setters that pass live quote, application and programming-point objects.

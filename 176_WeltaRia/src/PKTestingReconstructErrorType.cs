@@ -38,6 +38,9 @@ namespace WeltaRia
         Full = 6,
         InfiniteLoop = 7,
         Minor = 8,
-        NoConfiguration = 9
+        NoConfiguration = 9,
+        // Named by 059's window and door configurator (appended).
+        Other = 10,
+        UnRecoverableMarvSkins = 11
     }
 }

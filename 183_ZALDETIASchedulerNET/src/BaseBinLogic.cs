@@ -147,6 +147,17 @@ namespace ZALDETIA.SchedulerNET
 			return nSuccess;
 		}
 
+		/// <summary>
+		/// Bins the items of a release (IViewTag, in their order) as CreateBinsPMS bins assembly sequences.
+		/// </summary>
+		public virtual bool CreateBins(ArrayList viewItems)
+		{
+			ArrayList sequences = new ArrayList();
+			foreach (ZALDETIA.View.IViewTag tag in viewItems)
+				sequences.Add(new AssemblySequence { AssemblySequenceID = int.Parse(tag.SequenceID) });
+			return CreateBinsPMS(sequences);
+		}
+
         /// <summary>
         /// Responsible for creating all Bins on the given View.  Carts are not encapsulated since a 
         /// bin will only ever be on one cart.  This function runs the task on the background.

@@ -12,5 +12,7 @@ namespace ZALDETIA.SchedulerNET
 		void Initialize(BaseDataAccess dataAccess, SchedulerConfiguration config);
 
 		bool CreateBinsPMS(ArrayList viewItems);
+
+		bool CreateBins(ArrayList viewItems);
 	}
 }

@@ -7,7 +7,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
     /// The base of the rule details controls (target, action, condition and the whole rule): each
     /// checks, loads and saves its part of a rule, and says which part it is.
     /// </summary>
-    public class BaseControl : UserControl
+    public class BaseControl : UserControl, IRuleDetailControl
     {
         public virtual RuleDetailControlTypes Type
         {

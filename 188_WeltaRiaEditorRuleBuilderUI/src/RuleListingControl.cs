@@ -12,7 +12,6 @@ using WeltaRiaEditor.PKScriptGenerator;
 using WeltaRiaEditor.RuleBuilder.UI.Forms;
 using WeltaRiaEditor.TemplatesLogicCore;
 using TenTec.Windows.iGridLib;
-using WPFDialogs;
 
 
 namespace WeltaRiaEditor.RuleBuilder.UI
@@ -482,13 +481,13 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                             sTempID = Convert.ToString((int)oCurrentRule.TargetShape);
                         }
                         break;
-                    case SimpleRuleTypes.SetParametricDrawing:
+                    case SimpleRuleTypes.SwitchDrawingParametric:
                         var oParametricRule = oCurrentRule as SetParametricDrawingRule;
                         sTempTarget = oParametricRule.Parametric.Name;
                         int iParametricID = oParametricRule.Parametric.ID;
                         sTempID = iParametricID.ToString();
                         break;
-                    case SimpleRuleTypes.SetParameterValueDrawing:
+                    case SimpleRuleTypes.SetDrawingParameterValue:
                         var oParameterRule = oCurrentRule as SetParameterValueDrawingRule;
                         sTempTarget = oParameterRule.Parameter.Name;
                         int iParameterID = oParameterRule.Parameter.ID;
@@ -782,9 +781,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                 oRule = new BOMRule();
             else if(CoreRoutines.IsPricingRule(CurrentRuleType))
                 oRule = new PricingRule();
-            else if(CurrentRuleType is SimpleRuleTypes.SetParametricDrawing)
+            else if(CurrentRuleType is SimpleRuleTypes.SwitchDrawingParametric)
                 oRule = new SetParametricDrawingRule();
-            else if(CurrentRuleType is SimpleRuleTypes.SetParameterValueDrawing)
+            else if(CurrentRuleType is SimpleRuleTypes.SetDrawingParameterValue)
                 oRule = new SetParameterValueDrawingRule();
             else
                 oRule = new SimpleRule();
@@ -827,7 +826,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                 case SimpleRuleTypes.BOMOptionsByPartInstrPropertyEvalAndSet:
                 case SimpleRuleTypes.BOMOptionsProperty:
                 case SimpleRuleTypes.BOMOptionsPropertyEvalAndSet:
-                    SourceRule.Action = SRActions.Add;
+                    SourceRule.Action = SRActions.PlusEquals;
                     break;
             }
             switch (CurrentRuleType)
@@ -899,12 +898,12 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                         ((PricingRule)SourceRule).TargetPriceModID = int.Parse(aPricingModifiers[0].Value);
                     }
                     ((PricingRule)SourceRule).PriceBookID = CurrentPriceBookID;
-                    ((PricingRule)SourceRule).Action = SRActions.Add;
+                    ((PricingRule)SourceRule).Action = SRActions.PlusEquals;
                     ((PricingRule)SourceRule).Adder = 1;
                     break;
                 case SimpleRuleTypes.PricingEvalAndSet:
                     ((PricingRule)SourceRule).PriceBookID = CurrentPriceBookID;
-                    ((PricingRule)SourceRule).Action = SRActions.Add;
+                    ((PricingRule)SourceRule).Action = SRActions.PlusEquals;
                     ((PricingRule)SourceRule).Adder = 1;
                     break;
                 case SimpleRuleTypes.DrawingDisplayByAnswer:
@@ -919,13 +918,13 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                     SourceRule.Target.Type = SimpleRuleQuestionTypes.GrillePattern;
                     SourceRule.Target.GrillePatternID = 0;
                     break;
-                case SimpleRuleTypes.SetParametricDrawing:
+                case SimpleRuleTypes.SwitchDrawingParametric:
                     var aLoadedParametrics = ADrawingParametric.GetAllFromDatabase(CoreSettings.CurrentSystemSettings.ParadigmPlusConnectionString);
                     if (aLoadedParametrics.Length > 0)
                         ((SetParametricDrawingRule)SourceRule).Parametric = aLoadedParametrics[0];
                     break;
-                case SimpleRuleTypes.SetParameterValueDrawing:
-                    SourceRule.Action = SRActions.Add;
+                case SimpleRuleTypes.SetDrawingParameterValue:
+                    SourceRule.Action = SRActions.PlusEquals;
                     // Parameters are limited to the parametric selected in the toolbar.
                     var aLoadedParameters = ADrawingParametricParameter.GetAllFromDatabase(CoreSettings.CurrentSystemSettings.ParadigmPlusConnectionString, CurrentParametricID);
                     if (aLoadedParameters.Length > 0)
@@ -1155,10 +1154,10 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             else if (CoreRoutines.IsDrawingRule(SourceRule))
                 switch (SourceRule.RuleType)
                 {
-                    case SimpleRuleTypes.SetParametricDrawing:
+                    case SimpleRuleTypes.SwitchDrawingParametric:
                         oNewRule = new SetParametricDrawingRule();
                         break;
-                    case SimpleRuleTypes.SetParameterValueDrawing:
+                    case SimpleRuleTypes.SetDrawingParameterValue:
                         oNewRule = new SetParameterValueDrawingRule();
                         break;
                 }
@@ -1281,7 +1280,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                         ShowPriceBookSelection = true;
                         ShowDrawingParametricSelection = false;
                         break;
-                    case SimpleRuleTypes.SetParameterValueDrawing:
+                    case SimpleRuleTypes.SetDrawingParameterValue:
                         ShowPriceBookSelection = false;
                         ShowDrawingParametricSelection = true;
                         break;
@@ -1606,7 +1605,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                             oRuleList.Add(oRule);
                         }
                     }
-                    else if(oCurrentType is SimpleRuleTypes.SetParameterValueDrawing)
+                    else if(oCurrentType is SimpleRuleTypes.SetDrawingParameterValue)
                     {
                         var oWorkingRules = CoreRoutines.GetSetParametricValueRules(iCurrentParametricID);
                         foreach(var oRule in oWorkingRules)

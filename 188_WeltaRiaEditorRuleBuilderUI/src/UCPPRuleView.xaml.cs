@@ -90,54 +90,54 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             switch (this.RuleViewType)
             {
                 case ZALDETIARuleViewTypes.QnAFiltering:
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Q&A Filtering Rules", SimpleRuleTypes.QABrowToQBrowFilter));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Q&A Filtering Rules", SimpleRuleTypes.QACrwnToQCrwnFilter));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Grille App Q&A Filtering Rules", SimpleRuleTypes.QAGrilleAppToQGrilleAppFilter));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Q&A Filtering Rules", SimpleRuleTypes.WindowQAFilter));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Q&A Filtering Rules", SimpleRuleTypes.WrappingQAFilter));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Grille App Q&A Filtering Rules", SimpleRuleTypes.GrilleAppQAFilter));
                     break;
                 case ZALDETIARuleViewTypes.GrilleAppPatternFiltering:
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Grille App & Pattern Filter", SimpleRuleTypes.QAAppAndPattern));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Grille App & Pattern Filter", SimpleRuleTypes.GrilleAppAndPatternFilter));
                     break;
                 case ZALDETIARuleViewTypes.QnADefaulting:
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Q&A Defaulting Rules", SimpleRuleTypes.QABrowToQBrowDefault));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Grille App Defaulting Rules", SimpleRuleTypes.QAGrilleAppToQGrilleAppDefault));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Grille Pattern Defaulting Rules", SimpleRuleTypes.QAGrillePatternToQGrillePatternDefault));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Grille App Q&A Defaulting Rules", SimpleRuleTypes.QAGrilleAppDefault));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Q&A Defaulting Rules", SimpleRuleTypes.WindowQADefault));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Grille App Defaulting Rules", SimpleRuleTypes.GrilleAppDefault));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Grille Pattern Defaulting Rules", SimpleRuleTypes.GrillePatternDefault));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Grille App Q&A Defaulting Rules", SimpleRuleTypes.GrilleAppQADefault));
                     break;
                 case ZALDETIARuleViewTypes.WindowTransform:
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Transform Rules", SimpleRuleTypes.Transforms));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Transform Rules", SimpleRuleTypes.WindowTransform));
                     break;
 
                 case ZALDETIARuleViewTypes.Pricing:
                     cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Pricing Rules", SimpleRuleTypes.Pricing));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Price Book Changes", SimpleRuleTypes.PriceBookChange));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Price Book Changes", SimpleRuleTypes.SwitchPriceBook));
                     break;
 
                 case ZALDETIARuleViewTypes.BOM:
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Assembly Exclusion", SimpleRuleTypes.BOMBrowAssemblyExcl));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Assembly Instruction Exclusion", SimpleRuleTypes.BOMBrowAssmInstrExcl));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Assembly Instruction Value", SimpleRuleTypes.BOMBrowAssmInstr));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Part Code", SimpleRuleTypes.BOMBrowPartCode));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Part Exclusion", SimpleRuleTypes.BOMBrowPartExcl));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Part Instruction Exclusion", SimpleRuleTypes.BOMBrowPartInstrExcl));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Part Instruction Value", SimpleRuleTypes.BOMBrowPartInstr));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Part Value", SimpleRuleTypes.BOMBrowPart));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Routing Code Exclusion", SimpleRuleTypes.BOMBrowRoutingCodeExcl));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Assembly Exclusion", SimpleRuleTypes.BOMCrwnAssemblyExcl));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Assembly Instruction Exclusion", SimpleRuleTypes.BOMCrwnAssmInstrExcl));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Assembly Instruction Value", SimpleRuleTypes.BOMCrwnAssmInstr));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Part Code", SimpleRuleTypes.BOMCrwnPartCode));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Part Exclusion", SimpleRuleTypes.BOMCrwnPartExcl));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Part Instruction Exclusion", SimpleRuleTypes.BOMCrwnPartInstrExcl));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Part Instruction Value", SimpleRuleTypes.BOMCrwnPartInstr));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Part Value", SimpleRuleTypes.BOMCrwnPart));
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Routing Code Exclusion", SimpleRuleTypes.BOMCrwnRoutingCodeExcl));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Assembly Exclusion", SimpleRuleTypes.WindowAssemblyExclusion));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Assembly Instruction Exclusion", SimpleRuleTypes.WindowAssmInstrExclusion));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Assembly Instruction Value", SimpleRuleTypes.WindowAssmInstrValue));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Part Code", SimpleRuleTypes.WindowPartCode));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Part Exclusion", SimpleRuleTypes.WindowPartExclusion));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Part Instruction Exclusion", SimpleRuleTypes.WindowPartInstrExclusion));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Part Instruction Value", SimpleRuleTypes.WindowPartInstrValue));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Part Value", SimpleRuleTypes.WindowPartValue));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Window Routing Code Exclusion", SimpleRuleTypes.WindowRoutingCodeExclusion));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Assembly Exclusion", SimpleRuleTypes.WrappingAssemblyExclusion));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Assembly Instruction Exclusion", SimpleRuleTypes.WrappingAssmInstrExclusion));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Assembly Instruction Value", SimpleRuleTypes.WrappingAssmInstrValue));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Part Code", SimpleRuleTypes.WrappingPartCode));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Part Exclusion", SimpleRuleTypes.WrappingPartExclusion));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Part Instruction Exclusion", SimpleRuleTypes.WrappingPartInstrExclusion));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Part Instruction Value", SimpleRuleTypes.WrappingPartInstrValue));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Part Value", SimpleRuleTypes.WrappingPartValue));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Wrapping Routing Code Exclusion", SimpleRuleTypes.WrappingRoutingCodeExclusion));
                     
                     break;
                 case ZALDETIARuleViewTypes.DrawingParametrics:
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Parameter Value Rules", SimpleRuleTypes.SetParameterValue));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Parameter Value Rules", SimpleRuleTypes.SetDrawingParameterValue));
                     break;
                 case ZALDETIARuleViewTypes.DrawingRules:
-                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Switch Drawing Parametric", SimpleRuleTypes.SetParametric));
+                    cbxRuleType.Items.Add(new KeyValuePair<string, SimpleRuleTypes>("Switch Drawing Parametric", SimpleRuleTypes.SwitchDrawingParametric));
                     break;
                 default:
                     break;
@@ -183,10 +183,10 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             else if (CoreRoutines.IsDrawingRule(SourceRule))
                 switch (SourceRule.RuleType)
                 {
-                    case SimpleRuleTypes.SetParametric:
+                    case SimpleRuleTypes.SwitchDrawingParametric:
                         baseRule = new SetParametricDrawingRule();
                         break;
-                    case SimpleRuleTypes.SetParameterValue:
+                    case SimpleRuleTypes.SetDrawingParameterValue:
                         baseRule = new SetParameterValueDrawingRule();
                         break;
                 }
@@ -324,10 +324,10 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             else
                 switch (((KeyValuePair<string, SimpleRuleTypes>)cbxRuleType.SelectedItem).Value)
                 {
-                    case SimpleRuleTypes.SetParametric:
+                    case SimpleRuleTypes.SwitchDrawingParametric:
                         newRule = new SetParametricDrawingRule();
                         break;
-                    case SimpleRuleTypes.SetParameterValue:
+                    case SimpleRuleTypes.SetDrawingParameterValue:
                         newRule = new SetParameterValueDrawingRule();
                         break;
                     default:
@@ -689,8 +689,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                 this.cbxPricebooks.SelectionChanged += new System.Windows.Controls.SelectionChangedEventHandler(this.cbxPricebooks_SelectionChanged);
             }
             else
-                if (((KeyValuePair<string, SimpleRuleTypes>)e.AddedItems[0]).Value == SimpleRuleTypes.SetParameterValue
-                    || ((KeyValuePair<string, SimpleRuleTypes>)e.AddedItems[0]).Value == SimpleRuleTypes.SetParametric)
+                if (((KeyValuePair<string, SimpleRuleTypes>)e.AddedItems[0]).Value == SimpleRuleTypes.SetDrawingParameterValue
+                    || ((KeyValuePair<string, SimpleRuleTypes>)e.AddedItems[0]).Value == SimpleRuleTypes.SwitchDrawingParametric)
                 {
                     // -2 is the price book ID used for types that have no price book. The
                     // check-errors code treats -2 the same way for the selected rule ID.
@@ -752,84 +752,84 @@ namespace WeltaRiaEditor.RuleBuilder.UI
             // defaults and sets the action for the non-BOM types, so BOM cases appear in both.
             switch (((KeyValuePair<string, SimpleRuleTypes>)cbxRuleType.SelectedItem).Value)
             {
-                case SimpleRuleTypes.BOMBrowAssemblyExcl:
-                case SimpleRuleTypes.BOMCrwnAssemblyExcl:
-                case SimpleRuleTypes.BOMBrowAssmInstrExcl:
-                case SimpleRuleTypes.BOMCrwnAssmInstrExcl:
-                case SimpleRuleTypes.BOMBrowPartExcl:
-                case SimpleRuleTypes.BOMCrwnPartExcl:
-                case SimpleRuleTypes.BOMBrowPartInstrExcl:
-                case SimpleRuleTypes.BOMCrwnPartInstrExcl:
-                case SimpleRuleTypes.BOMBrowRoutingCodeExcl:
-                case SimpleRuleTypes.BOMCrwnRoutingCodeExcl:
+                case SimpleRuleTypes.WindowAssemblyExclusion:
+                case SimpleRuleTypes.WrappingAssemblyExclusion:
+                case SimpleRuleTypes.WindowAssmInstrExclusion:
+                case SimpleRuleTypes.WrappingAssmInstrExclusion:
+                case SimpleRuleTypes.WindowPartExclusion:
+                case SimpleRuleTypes.WrappingPartExclusion:
+                case SimpleRuleTypes.WindowPartInstrExclusion:
+                case SimpleRuleTypes.WrappingPartInstrExclusion:
+                case SimpleRuleTypes.WindowRoutingCodeExclusion:
+                case SimpleRuleTypes.WrappingRoutingCodeExclusion:
                     SourceRule.Action = SRActions.Exclude;
                     break;
-                case SimpleRuleTypes.BOMBrowAssmInstr:
-                case SimpleRuleTypes.BOMCrwnAssmInstr:
-                case SimpleRuleTypes.BOMBrowPartCode:
-                case SimpleRuleTypes.BOMCrwnPartCode:
-                case SimpleRuleTypes.BOMBrowPartInstr:
-                case SimpleRuleTypes.BOMCrwnPartInstr:
-                case SimpleRuleTypes.BOMBrowPart:
-                case SimpleRuleTypes.BOMCrwnPart:
-                    SourceRule.Action = SRActions.SetValue;
+                case SimpleRuleTypes.WindowAssmInstrValue:
+                case SimpleRuleTypes.WrappingAssmInstrValue:
+                case SimpleRuleTypes.WindowPartCode:
+                case SimpleRuleTypes.WrappingPartCode:
+                case SimpleRuleTypes.WindowPartInstrValue:
+                case SimpleRuleTypes.WrappingPartInstrValue:
+                case SimpleRuleTypes.WindowPartValue:
+                case SimpleRuleTypes.WrappingPartValue:
+                    SourceRule.Action = SRActions.Set;
                     break;
             }
             switch (((KeyValuePair<string, SimpleRuleTypes>)cbxRuleType.SelectedItem).Value)
             {
-                case SimpleRuleTypes.BOMBrowAssemblyExcl:
-                case SimpleRuleTypes.BOMCrwnAssemblyExcl:
+                case SimpleRuleTypes.WindowAssemblyExclusion:
+                case SimpleRuleTypes.WrappingAssemblyExclusion:
                     KeyValuePair<string, string>[] BOMAssemblies = CoreRoutines.GetBOMAssemblies();
 
                     if (BOMAssemblies.Length > 0)
                         ((BOMRule)SourceRule).TargetAssemblyID = int.Parse(BOMAssemblies[0].Value);
                     break;
-                case SimpleRuleTypes.BOMBrowAssmInstrExcl:
-                case SimpleRuleTypes.BOMCrwnAssmInstrExcl:
-                case SimpleRuleTypes.BOMBrowAssmInstr:
-                case SimpleRuleTypes.BOMCrwnAssmInstr:
+                case SimpleRuleTypes.WindowAssmInstrExclusion:
+                case SimpleRuleTypes.WrappingAssmInstrExclusion:
+                case SimpleRuleTypes.WindowAssmInstrValue:
+                case SimpleRuleTypes.WrappingAssmInstrValue:
                     KeyValuePair<string, string>[] BOMAssemblyInstructions = CoreRoutines.GetBOMAssemblyInstructions();
 
                     if (BOMAssemblyInstructions.Length > 0)
                         ((BOMRule)SourceRule).TargetAssmInstrID = int.Parse(BOMAssemblyInstructions[0].Value);
                     break;
-                case SimpleRuleTypes.BOMBrowPartExcl:
-                case SimpleRuleTypes.BOMCrwnPartExcl:
-                case SimpleRuleTypes.BOMBrowPartCode:
-                case SimpleRuleTypes.BOMCrwnPartCode:
-                case SimpleRuleTypes.BOMBrowPart:
-                case SimpleRuleTypes.BOMCrwnPart:
+                case SimpleRuleTypes.WindowPartExclusion:
+                case SimpleRuleTypes.WrappingPartExclusion:
+                case SimpleRuleTypes.WindowPartCode:
+                case SimpleRuleTypes.WrappingPartCode:
+                case SimpleRuleTypes.WindowPartValue:
+                case SimpleRuleTypes.WrappingPartValue:
                     KeyValuePair<string, string>[] BOMParts = CoreRoutines.GetBOMParts();
 
                     if (BOMParts.Length > 0)
                         ((BOMRule)SourceRule).TargetPartID = int.Parse(BOMParts[0].Value);
                     break;
-                case SimpleRuleTypes.BOMBrowPartInstrExcl:
-                case SimpleRuleTypes.BOMCrwnPartInstrExcl:
-                case SimpleRuleTypes.BOMBrowPartInstr:
-                case SimpleRuleTypes.BOMCrwnPartInstr:
+                case SimpleRuleTypes.WindowPartInstrExclusion:
+                case SimpleRuleTypes.WrappingPartInstrExclusion:
+                case SimpleRuleTypes.WindowPartInstrValue:
+                case SimpleRuleTypes.WrappingPartInstrValue:
                     KeyValuePair<string, string>[] BOMPartInstructions = CoreRoutines.GetBOMPartInstructions();
 
                     if (BOMPartInstructions.Length > 0)
                         ((BOMRule)SourceRule).TargetPartInstrID = int.Parse(BOMPartInstructions[0].Value);
                     break;
-                case SimpleRuleTypes.BOMBrowRoutingCodeExcl:
-                case SimpleRuleTypes.BOMCrwnRoutingCodeExcl:
+                case SimpleRuleTypes.WindowRoutingCodeExclusion:
+                case SimpleRuleTypes.WrappingRoutingCodeExclusion:
                     KeyValuePair<string, string>[] BOMRoutingCodes = CoreRoutines.GetBOMRoutingCodes();
 
                     if (BOMRoutingCodes.Length > 0)
                         ((BOMRule)SourceRule).TargetRoutingCodeID = int.Parse(BOMRoutingCodes[0].Value);
                     break;
-                case SimpleRuleTypes.QABrowToQBrowFilter:
-                case SimpleRuleTypes.QACrwnToQCrwnFilter:
-                case SimpleRuleTypes.QAGrilleAppToQGrilleAppFilter:
+                case SimpleRuleTypes.WindowQAFilter:
+                case SimpleRuleTypes.WrappingQAFilter:
+                case SimpleRuleTypes.GrilleAppQAFilter:
                     SourceRule.Action = SRActions.Exclude;
                     break;
-                case SimpleRuleTypes.QAAppAndPattern:
+                case SimpleRuleTypes.GrilleAppAndPatternFilter:
                     SourceRule.Action = SRActions.Exclude;
                     // Target is used here without being created, so QAAppAndPattern rules rely on
                     // ValidateRule having already given them a Target.
-                    SourceRule.Target.Type = SimpleRuleQuestionTypes.PRGrilleApp;
+                    SourceRule.Target.Type = SimpleRuleQuestionTypes.GrilleApp;
                     SourceRule.Target.GrilleAppID = 0;
                     break;
                 case SimpleRuleTypes.Pricing:
@@ -841,26 +841,26 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                         ((PricingRule)SourceRule).TargetPriceModID = int.Parse(PricingModifiers[0].Value);
 
                     ((PricingRule)SourceRule).PriceBookID = (int)this.cbxPricebooks.SelectedValue;
-                    ((SimpleRule)((PricingRule)SourceRule)).Action = SRActions.SetValue;
+                    ((SimpleRule)((PricingRule)SourceRule)).Action = SRActions.Set;
                     ((PricingRule)SourceRule).Adder = 1;
                     break;
-                case SimpleRuleTypes.PriceBookChange:
+                case SimpleRuleTypes.SwitchPriceBook:
                     ((PricingRule)SourceRule).PriceBookID = (int)this.cbxPricebooks.SelectedValue;
-                    ((SimpleRule)((PricingRule)SourceRule)).Action = SRActions.SetValue;
+                    ((SimpleRule)((PricingRule)SourceRule)).Action = SRActions.Set;
                     ((PricingRule)SourceRule).Adder = 1;
                     break;
 
-                case SimpleRuleTypes.QAGrilleAppToQGrilleAppDefault:
+                case SimpleRuleTypes.GrilleAppDefault:
                     SourceRule.Target = new SimpleRuleQuestion();
-                    SourceRule.Target.Type = SimpleRuleQuestionTypes.PRGrilleApp;
+                    SourceRule.Target.Type = SimpleRuleQuestionTypes.GrilleApp;
                     SourceRule.Target.GrilleAppID = 0;
                     break;
-                case SimpleRuleTypes.QAGrillePatternToQGrillePatternDefault:
+                case SimpleRuleTypes.GrillePatternDefault:
                     SourceRule.Target = new SimpleRuleQuestion();
-                    SourceRule.Target.Type = SimpleRuleQuestionTypes.PRGrillePattern;
+                    SourceRule.Target.Type = SimpleRuleQuestionTypes.GrillePattern;
                     SourceRule.Target.GrillePatternID = 0;
                     break;
-                case SimpleRuleTypes.SetParametric:
+                case SimpleRuleTypes.SwitchDrawingParametric:
                     // Drawing defaults read the connection from the core settings, not from this
                     // control's ConnectionString.
                     ADrawingParametric[] Parametrics = ADrawingParametric.GetAllFromDatabase(CoreSettings.CurrentSystemSettings.ParadigmPlusConnectionString);
@@ -868,8 +868,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI
                     if (Parametrics.Length > 0)
                         ((SetParametricDrawingRule)SourceRule).Parametric = Parametrics[0];
                     break;
-                case SimpleRuleTypes.SetParameterValue:
-                    SourceRule.Action = SRActions.SetValue;
+                case SimpleRuleTypes.SetDrawingParameterValue:
+                    SourceRule.Action = SRActions.Set;
                     // Parameters are limited to the current parametric, so CurrentParametricID
                     // must be set before a SetParameterValue rule is created.
                     ADrawingParametricParameter[] ParametricParameters = ADrawingParametricParameter.GetAllFromDatabase(CoreSettings.CurrentSystemSettings.ParadigmPlusConnectionString, this.CurrentParametricID);

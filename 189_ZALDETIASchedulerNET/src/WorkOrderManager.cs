@@ -43,7 +43,7 @@ namespace ZALDETIA.SchedulerNET
 		public WorkOrderList SplitWorkOrders(WorkOrderList workOrders, bool bManual)
 		{
             bool bRefresh = false;
-            return this.SplitWorkOrders(workOrders, false, ref bRefresh);
+            return this.SplitWorkOrders(workOrders, bManual, ref bRefresh);
 		}
         /// <summary>
         /// Returns every record produced for all input orders. bRefresh only ever goes from false
@@ -127,7 +127,7 @@ namespace ZALDETIA.SchedulerNET
 		private WorkOrderList SplitWorkOrderConfigured(WorkOrder order,bool bManual)
 		{
             bool bRefresh = false;
-            return this.SplitWorkOrderConfigured(order, false, ref bRefresh);
+            return this.SplitWorkOrderConfigured(order, bManual, ref bRefresh);
 		}
 		private WorkOrderList SplitWorkOrderNonConfigured(WorkOrder order, bool bManual, ref bool bRefresh)
 		{
@@ -213,8 +213,9 @@ namespace ZALDETIA.SchedulerNET
                         string newName = order.WorkOrderNumber + " " + index.ToString() + "of" + order.Quantity;
 
                         WorkOrder testOrder = order.CloneMe();
-                        // Each unit needs a new ID, because the clone starts with the parent's ID.
-                        testOrder.WorkOrderID = Guid.NewGuid().ToString();
+                        // Each unit needs a new ID, because the clone starts with the parent's ID. It starts
+                        // with none (0), and the data layer gives it the next one when the unit is added.
+                        testOrder.WorkOrderID = 0;
                         testOrder.WorkOrderIndex = index;
                         testOrder.WorkOrderNumber = newName;
                         testOrder.WorkOrderQty = WorkOrderManager.BASE_QUANTITY;
@@ -320,15 +321,15 @@ namespace ZALDETIA.SchedulerNET
 				string newName = order.WorkOrderNumber + " " + index.ToString() + "of" + dqty;
 
 				WorkOrder testOrder = order.CloneMe();
-				// The ID assigned depends on the schema in use: a fixed value under the FENMERO
-				// schema, a new GUID otherwise.
+				// The unit starts with no ID (0) under either schema; the data layer gives it the
+				// next one when it is added.
 				if (m_oConfig.UseFENMEROSchema)
 				{
-					testOrder.WorkOrderID = "0";
+					testOrder.WorkOrderID = 0;
 				}
 				else
 				{
-					testOrder.WorkOrderID = Guid.NewGuid().ToString();
+					testOrder.WorkOrderID = 0;
 				}
 				testOrder.WorkOrderIndex = index;
 				testOrder.WorkOrderNumber = newName;
@@ -377,15 +378,15 @@ namespace ZALDETIA.SchedulerNET
 					string newName = order.WorkOrderNumber + " " + index.ToString() + "of" + order.Quantity;
 
 					WorkOrder testOrder = order.CloneMe();
-					// Under the FENMERO schema every unit gets the same fixed ID value. Otherwise each
-					// unit gets a new GUID.
+					// Under the FENMERO schema every unit starts with the same fixed ID value, otherwise
+					// with none (0); the data layer gives each the next ID when it is added.
 					if (!m_oConfig.UseFENMEROSchema)
 					{
-					testOrder.WorkOrderID = Guid.NewGuid().ToString();
+					testOrder.WorkOrderID = 0;
 					}
 					else
 					{
-						testOrder.WorkOrderID = "-999";
+						testOrder.WorkOrderID = -999;
 					}
 					testOrder.WorkOrderIndex = index;
 					testOrder.WorkOrderNumber = newName;

@@ -18,6 +18,14 @@ namespace WeltaRia
         // Named by the configurator's screens (132).
         AutoAdvance = 9,
         Highlight = 10,
-        None = 11
+        None = 11,
+        // Named by the graphic DEC screen (132's FormMain).
+        ClearQuestions = ClearQuestionFocus,
+        LatestUnit = SelectFirstWindowSet,
+        LatestMull = SelectFirstWrapping,
+        All = SelectAllUnits,
+        // Named by 132's steps configurator (appended).
+        Both = 12,
+        NoError = 13
     }
 }

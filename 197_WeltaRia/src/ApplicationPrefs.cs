@@ -42,7 +42,12 @@ namespace WeltaRia
             AllCombined = 6,
             Combined = CombinedProductSelectionAndDEC,
             DpiSensitive = 7,
-            ListInExpanders = 8
+            ListInExpanders = 8,
+            // Named by the graphic DEC screen (132's FormMain).
+            NewThreeColumns = Graphical,
+            // Named by 132's steps configurator (appended).
+            Steps = StepConfigurator,
+            SplitThreeLeft = 9
         }
         /// <summary>
         /// Saved as its integer value, like DECFormLayouts, so member order is part of the file
@@ -59,7 +64,11 @@ namespace WeltaRia
             AcceptAndNew = AcceptNew,
             AcceptAndCopy = AcceptCopy,
             // Named by the configurator's screens (132).
-            AutoNone = 4
+            AutoNone = 4,
+            // Named by the graphic DEC screen (132's FormMain).
+            CancelAndClose = AcceptClose,
+            CancelAndCloseNew = AcceptNew,
+            CancelAndCloseCopy = AcceptCopy
         }
 
         Size m_szDEC, m_szWrap;
@@ -101,11 +110,12 @@ namespace WeltaRia
         public ApplicationPrefs(string rootDir)
         {
             m_sRootDir = rootDir;
-            // Cuts the path back to its last backslash, so "C:\App\Data" becomes "C:\App" and the
-            // file is "C:\App\PProperties.xml". A path ending in a backslash only loses that
-            // backslash. A path with no backslash makes LastIndexOf return -1, and Substring then
+            // Cuts the path back to its last separator, so "C:\App\Data" becomes "C:\App" and the
+            // file is "C:\App\PProperties.xml" (a path the running system gives, such as the assembly's
+            // location under Mono, may use "/"). A path ending in a separator only loses that
+            // separator. A path with none makes LastIndexOfAny return -1, and Substring then
             // throws ArgumentOutOfRangeException.
-            m_sRootDir = m_sRootDir.Substring(0, m_sRootDir.LastIndexOf(@"\")); // One directory above
+            m_sRootDir = m_sRootDir.Substring(0, m_sRootDir.LastIndexOfAny(new[] { '\\', '/' })); // One directory above
 
             // Fill in current path
             m_sFullPath = m_sRootDir + @"\" + FILENAME;

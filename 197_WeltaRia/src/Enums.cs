@@ -100,7 +100,19 @@ namespace WeltaRia
         // Named by the configurator's screens (132).
         ClearAnswersCommand = 122,
         QuoteCalculationEngine = 123,
-        UNET = 124
+        UNET = 124,
+        // Named by 059's window and door configurator (appended).
+        ApplicationDefault = 125,
+        ApplicationObject = 126,
+        BusinessLogic = 127,
+        Dealer = 128,
+        GlobalChange = GlobalChanges,
+        Line = 129,
+        QAAPI_RuleImportser = 130,
+        SpecialEvent = 131,
+        Test = 132,
+        // Named by 132's steps configurator (appended).
+        Configurator = Application
     }
 
     public enum AssemblyTypes
@@ -185,7 +197,10 @@ namespace WeltaRia
         StartYMop = 22,
         // Named by the older DEC controls (243).
         PreMay2017 = 23,
-        Version2015 = 24
+        Version2015 = 24,
+        // Named by the classic graphic DEC screen (132's FormMain): the first version, and none set.
+        PriorTo25Aug2008 = Original,
+        Unknown = None
     }
 
     public enum CommonLock
@@ -215,6 +230,8 @@ namespace WeltaRia
         Common = 31,
         // Members the brickmould PK library (008, 184) names (appended).
         Commonly_Locked = 32,
+        // Named by 059's window and door configurator (appended).
+        CommonUnLocked = 33
     }
 
     public enum CommonLogicValues
@@ -284,6 +301,8 @@ namespace WeltaRia
     {
         VSA,
         VBNET,
+        // Named by 073's unit test run: none chosen yet (appended).
+        None
     }
 
     public enum CustomLocation
@@ -324,6 +343,14 @@ namespace WeltaRia
         Pricing,
         WindowInformation,
         SizingCalculations,
+        // Named by the classic graphic DEC screen (132's FormMain).
+        FlatBom = BomFlat,
+        BomText = BomMultiText,
+        BomForm = BomMultiForm,
+        BomXml = BomMultiXml,
+        Price = Pricing,
+        WindowInfo = WindowInformation,
+        Sizing = SizingCalculations,
     }
 
     public enum DllTypes
@@ -701,7 +728,12 @@ namespace WeltaRia
         NumberWideSide = 5,
         WindowWidthDecimal = 6,
         // Named by the configurator's screens (132).
-        UnitWideNumberOf = 7
+        UnitWideNumberOf = 7,
+        // Named by 059's window and door configurator (appended).
+        Frame = 8,
+        NumWide = NumberWide,
+        Number = 9,
+        Width = 10
     }
 
     public enum LimitationUserTypes
@@ -1089,7 +1121,19 @@ namespace WeltaRia
         // 165's mulling options form: the side-by-side workflow it adds units in (the one GetMullingWorkflow names CustomMulling),
         // and a removal, which is no group's workflow.
         Mulling = CustomMulling,
-        UnitRemoval = 60
+        UnitRemoval = 60,
+        // Named by the classic graphic DEC screen (132's FormMain): no workflow yet, stacking, the custom mulling grid
+        // (FormSideBySideWindowSets), side by side; and a first-time state that nothing sets.
+        WorkflowNotChosen = NotSet,
+        WorkflowChosen_Step = StandardStacking,
+        WorkflowChosen_Mull = CustomMullingGrid,
+        WorkflowChosen_SideBySide = AddSideBySide,
+        WorkflowChosen_FirstTime = 61,
+        // Named by 059's window and door configurator (appended).
+        StainedGlassText = 62,
+        // Named by 132's steps configurator (appended).
+        DecAcfg = 63,
+        MonsterMull = 64
     }
 
     public enum NomenclatureRoles
@@ -1118,7 +1162,12 @@ namespace WeltaRia
         LoadedFrom = 28,
         NomenclatureWindow = 29,
         ProductMatchSearch = 30,
-        SearchOrAccessories = 31
+        SearchOrAccessories = 31,
+        // Named by 059's window and door configurator (appended).
+        Unknown = 32,
+        // Named by 132's steps configurator (appended).
+        Manufacturing = 33,
+        RFQAssessment = 34
     }
         
     public enum PKConversionErrorLevels
@@ -1130,7 +1179,10 @@ namespace WeltaRia
         Information,
         NoDefaultAnswer,
         RemovedAnswer,
-        RequiresInput
+        RequiresInput,
+        // Named by 059's window and door configurator (appended).
+        Conversion_Caused_Part_Change = 8,
+        Fatal = FatalError
     }
     
     public enum PKConversionErrorsType
@@ -1150,7 +1202,10 @@ namespace WeltaRia
         QuestionMissing = 12,
         // Named by the configurator's screens (132).
         OverlappingPKs = 13,
-        UnusablePKs = 14
+        UnusablePKs = 14,
+        // Named by 132's steps configurator (appended).
+        MissingField = 15,
+        Tooling = 16
     }
 
     public enum PKDataMethods
@@ -3024,7 +3079,21 @@ namespace WeltaRia
         ValueListNonEditable = 6451,
         ListTrueFalse = 6452,
         ListExtended = 6453,
-        Dependent = 6454
+        Dependent = 6454,
+        // Named by 059's window and door configurator (appended).
+        AnswerTable = 6455,
+        DecimalQuestion = 6456,
+        DropDownList = 6457,
+        FloatBoxAnswerList = 6458,
+        FreeFormatText = 6459,
+        Message = 6460,
+        RadioList = 6461,
+        Selection = 6462,
+        eQTDimensionList = 6463,
+        eQTQuestionList = 6464,
+        // Named by 073's unit test run: a single select whose answers show images, and a decimal number entry (appended).
+        SingleSelectWithImage = 6465,
+        NumericWithDecimals = DecimalQuestion
     }
 
     public enum QuickCodeTypes
@@ -3049,7 +3118,12 @@ namespace WeltaRia
         // Named by 073 (the unit tests' part quick codes) (appended).
         Parts = 8,
         // Named by the configurator's screens (132).
-        ViewCode = 9
+        ViewCode = 9,
+        // Named by 059's window and door configurator (appended).
+        WG = WindowGroup,
+        WIDTH = 10,
+        WINDOW = 11,
+        WS = 12
     }
 
     public enum RatingComparisonType
@@ -3171,7 +3245,10 @@ namespace WeltaRia
         MullX2Wide = 26,
         Stack = 27,
         TopSash = 28,
-        TraditionalStacking = 29
+        TraditionalStacking = 29,
+        // Named by 132's steps configurator (appended).
+        StackToDefinedSize = 30,
+        StackToMiscUnit = 31
     }
     
     public enum StandardSizeRecommendationAwardTypes
@@ -3194,7 +3271,9 @@ namespace WeltaRia
         WindowGroupStandard = 2,
         windowset = 3,
         // Named by 165's standard images generator.
-        NewWindow = 4
+        NewWindow = 4,
+        // Named by 073's unit test run: a window set standard, applied from its stored XML (appended).
+        Standard = WindowBased
     }
 
     public enum StandardWindowLocations
@@ -3393,7 +3472,9 @@ namespace WeltaRia
         Generic = 2796,
         GroupUnit = 2797,
         // Named by the configurator's screens (132).
-        StandardRough = 2798
+        StandardRough = 2798,
+        // Named by 059's window and door configurator (appended).
+        Mull = 2799
     }
 
     /// <summary>
@@ -3415,7 +3496,20 @@ namespace WeltaRia
         // Named by the configurator's screens (132).
         Nomenclature = 9,
         // Named by the configurator's screens (132).
-        MirrorMullAssessment = 10
+        MirrorMullAssessment = 10,
+        // Named by 059's window and door configurator (appended).
+        AssessmentItem = 11,
+        AssessmentWithConfiguration = 12,
+        AssessmentWithoutConfiguration = 13,
+        ClientMachine = 14,
+        NewWindow = 15,
+        NotSpecified = None,
+        Nothing = None,
+        Plenum = 16,
+        QuestionOnly = 17,
+        Standard = 18,
+        Undefined = None,
+        UpgradeAssessmentDoor = 19
     }
 
     /// <summary>

@@ -1238,6 +1238,9 @@ namespace WeltaRia
 
         public bool StopAtLayout { get; set; }
 
+        /// <summary>Whether a normal quick code builds its line from the line defaults (132's steps configurator reads it).</summary>
+        public bool ApplyLineDefaults { get; set; }
+
         public int WSID { get; set; }
 
         public int NumberWide { get; set; }

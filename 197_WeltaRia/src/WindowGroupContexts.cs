@@ -34,7 +34,19 @@ namespace WeltaRia
         SpecialOrder = 8,
         TouchQuote = 9,
         // Named by the configurator's screens (132).
-        DEC = 10
+        DEC = 10,
+        // Named by 059's window and door configurator (appended).
+        Assessment = 11,
+        CopyFromRoomToqWin = 12,
+        CopyLine = NewFromCopy,
+        EDI = 13,
+        EditConfiguration = 14,
+        EditDesign = 15,
+        EditLine = Edit,
+        NewLine = New,
+        Transformation = 16,
+        WebWindowSetStandardEdit = 17,
+        WebWindowSetStandardNew = 18
     }
     #endregion
 }

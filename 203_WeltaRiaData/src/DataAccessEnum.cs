@@ -12,7 +12,12 @@ namespace WeltaRia.Data
         
         Mixed,
 
-        None
+        None,
+        // Named by 059's window and door configurator (appended).
+        ADataAccess = Local,
+        LocalDbOnly = Local,
+        RemoteDbOnly = Remote,
+        Xml = Remote
     }
 
     public enum EdgeInterpolation

@@ -1630,7 +1630,8 @@ namespace WeltaRia
                 }
                 else
                 {
-                    retVal = Assembly.LoadFrom(DLLName); // old name where each brand has its own version of pk dll's
+                    // With the platform's separators, so a PK library's own references resolve from its folder.
+                    retVal = Assembly.LoadFrom(DLLName.Replace('\\', Path.DirectorySeparatorChar)); // old name where each brand has its own version of pk dll's
                 }
             }
             catch

@@ -151,7 +151,7 @@ namespace ZALDETIA.SchedulerNET.Modeling
 
 			// Every visible day is rebuilt from scratch, so this must run again after any change
 			// to the month shown or to a schedule's start date or shift.
-			foreach( Cell cell in myMonthCalendar1.Days )
+			foreach( ZALDETIA.WinControls.Component.Cell cell in myMonthCalendar1.Days )
 			{
 				cell.Shifts.Clear();
 				ShiftInstanceDataList alShifts = GetShifts(cell.CellDate);				
@@ -225,7 +225,7 @@ namespace ZALDETIA.SchedulerNET.Modeling
 				ZALDETIA.View.IViewTag oTag = (ZALDETIA.View.IViewTag)m_alSelectedItems[i];
 				alWorkOrderIDs.Add(oTag.SequenceID);
 			}
-			ArrayList alList = m_oModelDataAccess.GetMasterScheduleForAssemblies(alWorkOrderIDs);
+			MasterScheduleList alList = m_oModelDataAccess.GetMasterScheduleForAssemblies(alWorkOrderIDs);
 			m_alMasterScheduleDataList = new MasterScheduleDataList();
 			foreach( ZALDETIA.SchedulerNET.MasterSchedule xLeadTime in alList)
 			{
@@ -234,7 +234,7 @@ namespace ZALDETIA.SchedulerNET.Modeling
 				DateTime Start = CalculatedateStartDate(xLeadTime.LeadTime);
 				MasterScheduleData oData = new MasterScheduleData();
 				oData.Name = xLeadTime.Name;
-				oData.ScheduleID = xLeadTime.ScheduleID;
+				oData.ScheduleID = Convert.ToString(xLeadTime.ScheduleID);
 				oData.LeadTime = xLeadTime.LeadTime;
 				oData.StartDate = Start;
 				// The schedule starts in the first shift of its start day; a day with no shifts

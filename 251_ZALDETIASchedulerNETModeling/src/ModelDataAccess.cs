@@ -152,13 +152,13 @@ namespace ZALDETIA.SchedulerNET.Modeling
 		/// database error is shown in a dialog and the rows read so far are returned. In the other
 		/// mode the exception propagates to the caller.
 		/// </summary>
-		public MasterScheduleList GetMasterScheduleForAssemblies(ArrayList Assemblies)
+		public virtual MasterScheduleList GetMasterScheduleForAssemblies(ArrayList Assemblies)
 		{
 			string sQuery;
 			SqlCommand command;
 			SqlDataReader reader = null;
 			MasterScheduleList ShippingSchedule = new MasterScheduleList();
-			MasterSchedule sched = new MasterSchedule(this.m_oSchedulerConfig.UseFENMEROSchema);
+			MasterSchedule sched = new MasterSchedule();
 			
 			if (m_oSchedulerConfig.UseFENMEROSchema)
 			{
@@ -184,8 +184,8 @@ namespace ZALDETIA.SchedulerNET.Modeling
                     
 					while(reader.Read())
 					{
-						sched = new MasterSchedule(this.m_oSchedulerConfig.UseFENMEROSchema);
-						sched.ScheduleID = Convert.ToString(reader["MasterScheduleID"]);
+						sched = new MasterSchedule();
+						sched.ScheduleID = Convert.ToInt32(reader["MasterScheduleID"]);
 						sched.Name = Convert.ToString(reader["Name"]);
 						sched.LeadTime = (int)reader["LeadTime"];
 						
@@ -206,12 +206,11 @@ namespace ZALDETIA.SchedulerNET.Modeling
 							sched.BinningClass = string.Empty;
 
 						#region Default View ID for the returned MasterSchedule
-						// When there is no default view, FENMERO mode falls back to an empty string,
-						// while the inline-SQL mode below falls back to the text of Guid.Empty.
+						// When there is no default view, both modes fall back to 0.
 						if(reader["DefaultViewID"] != System.DBNull.Value)
-							sched.DefaultViewID = Convert.ToString((int)reader["DefaultViewID"]);
+							sched.DefaultViewID = (int)reader["DefaultViewID"];
 						else
-							sched.DefaultViewID = string.Empty;
+							sched.DefaultViewID = 0;
 						#endregion
 
 						ShippingSchedule.Add(sched);
@@ -262,14 +261,14 @@ namespace ZALDETIA.SchedulerNET.Modeling
 				while(reader.Read())
 				{
 					sched = new MasterSchedule();
-					// This branch always runs with the flag false, so MSID is read as a Guid.
+					// MasterSchedule holds int IDs, so MSID is read as an int in either mode.
 					if(m_bUseFENMEROSchema)
 					{
-						sched.ScheduleID = Convert.ToString((int)reader["MSID"]);
+						sched.ScheduleID = (int)reader["MSID"];
 					}
 					else
 					{
-						sched.ScheduleID = Convert.ToString((Guid)reader["MSID"]);
+						sched.ScheduleID = Convert.ToInt32(reader["MSID"]);
 					}
 					sched.Name = (string)reader["Name"];
 					sched.LeadTime = (int)reader["LeadTime"];
@@ -310,9 +309,9 @@ namespace ZALDETIA.SchedulerNET.Modeling
 						sched.BinningClass = "";
 
 					if(reader["DefaultViewID"] != System.DBNull.Value)
-						sched.DefaultViewID = Convert.ToString((int)reader["DefaultViewID"]);
+						sched.DefaultViewID = (int)reader["DefaultViewID"];
 					else
-						sched.DefaultViewID = Guid.Empty.ToString();
+						sched.DefaultViewID = 0;
 
 					ShippingSchedule.Add(sched);
 				}
@@ -328,7 +327,7 @@ namespace ZALDETIA.SchedulerNET.Modeling
 		/// A date is a work day when at least one matching calendar row with IsWorkDay = 1 comes
 		/// back. In FENMERO mode an error is shown in a dialog and the method returns false.
 		/// </summary>
-		public bool ValidWorkDay(DateTime Date)
+		public virtual bool ValidWorkDay(DateTime Date)
 		{
 			bool bReturn = false;
 			string sSQL;
@@ -397,7 +396,7 @@ namespace ZALDETIA.SchedulerNET.Modeling
 		/// date. Both IDs are parsed as int in FENMERO mode and as Guid otherwise, and a malformed
 		/// string throws a FormatException here.
 		/// </summary>
-		public WorkstationList GetWIPWorkCentersForSchedule(string MasterScheduleID, 
+		public virtual WorkstationList GetWIPWorkCentersForSchedule(string MasterScheduleID, 
 			System.DateTime SelectedDate, string ShiftID)
 		{
 			if (m_bUseFENMEROSchema)
@@ -610,7 +609,7 @@ namespace ZALDETIA.SchedulerNET.Modeling
 		/// <param name="SelectedDate"></param>
 		/// <param name="ShiftID"></param>
 		/// <returns></returns>
-		public WorkstationList GetWIPWorkCentersForShiftInstance(System.DateTime SelectedDate, string ShiftID)
+		public virtual WorkstationList GetWIPWorkCentersForShiftInstance(System.DateTime SelectedDate, string ShiftID)
 		{
 			if (m_bUseFENMEROSchema)
 			{
@@ -774,7 +773,7 @@ namespace ZALDETIA.SchedulerNET.Modeling
 		/// <param name="SelectedDate"></param>
 		/// <param name="ShiftID"></param>
 		/// <returns></returns>
-		public WorkstationList GetScheduledWorkCentersForShiftInstance(System.DateTime SelectedDate, string ShiftID)
+		public virtual WorkstationList GetScheduledWorkCentersForShiftInstance(System.DateTime SelectedDate, string ShiftID)
 		{
 			if (m_bUseFENMEROSchema)
 			{
@@ -1044,7 +1043,7 @@ namespace ZALDETIA.SchedulerNET.Modeling
 		/// Returns the scheduled (status 0) load per workstation for one master schedule, shift and
 		/// date.
 		/// </summary>
-		public WorkstationList GetScheduledWorkCentersForSchedule(string MasterScheduleID, 
+		public virtual WorkstationList GetScheduledWorkCentersForSchedule(string MasterScheduleID, 
 			System.DateTime SelectedDate, string ShiftID)
 		{
 			if (m_bUseFENMEROSchema)
@@ -1245,7 +1244,7 @@ namespace ZALDETIA.SchedulerNET.Modeling
 		/// Lists the assembly instances at one work center for the schedule, shift and date. The
 		/// list is limited to the assemblies of the given work orders.
 		/// </summary>
-		public AssemblySeqDataList GetSelectedWorkCentersForWorkStation(int WorkCenterID, 
+		public virtual AssemblySeqDataList GetSelectedWorkCentersForWorkStation(int WorkCenterID, 
 			string MasterScheduleID, System.Collections.ArrayList alWorkOrderIDs, 
 			string ShiftID, System.DateTime SelectedDate)
 		{
@@ -1429,7 +1428,7 @@ namespace ZALDETIA.SchedulerNET.Modeling
 		/// Returns per-workstation capacity for one master schedule and shift on a date, limited to
 		/// the assemblies of the given work orders. No status filter is applied.
 		/// </summary>
-		public WorkstationList GetSelectedWorkCentersForSchedule(string MasterScheduleID, 
+		public virtual WorkstationList GetSelectedWorkCentersForSchedule(string MasterScheduleID, 
 			ArrayList alWorkOrderIDs, string ShiftID, System.DateTime SelectedDate)
 		{
 			if (m_bUseFENMEROSchema)
@@ -1762,7 +1761,7 @@ namespace ZALDETIA.SchedulerNET.Modeling
 		/// Returns the shift instances of a day. ShiftID and ShiftInstanceID are int text in FENMERO
 		/// mode and Guid text otherwise.
 		/// </summary>
-		public ShiftInstanceDataList GetShiftsForDay(DateTime SelectedDay)
+		public virtual ShiftInstanceDataList GetShiftsForDay(DateTime SelectedDay)
 		{
 			ShiftInstanceDataList siData = new ShiftInstanceDataList();
 

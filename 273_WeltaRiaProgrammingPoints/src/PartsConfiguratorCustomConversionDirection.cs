@@ -15,7 +15,7 @@ namespace WeltaRia.ProgrammingPoints
         /// Convert from custom specifications
         /// </summary>
         FromLineToPart,
-        // Members the configurator's screens name (appended).
-        PartConfiguratorPartToLineItem = 2
+        // The configurator's screens (132) name the part-to-line conversion so.
+        PartConfiguratorPartToLineItem = FromPartToLine
     }
 }

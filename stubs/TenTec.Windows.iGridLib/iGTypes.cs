@@ -8,7 +8,7 @@ namespace TenTec.Windows.iGridLib
 {
     public enum iGSortOrder { None, Ascending, Descending }
     public enum iGSortType { Default, ByValue, ByText, ByImageIndex, Custom, CustomCompareMethod, String, ByAuxValue, DateTimeOutlookStyle, CaseSensitive, UserDefined = Custom }
-    public enum iGRowType { Normal, AutoGroupRow, AutoGroup = AutoGroupRow }
+    public enum iGRowType { Normal, AutoGroupRow, AutoGroup = AutoGroupRow, DataRow = Normal, FirstLevel = AutoGroupRow }
     /// <summary>NotSet: the style leaves the type to the row's or column's style.</summary>
     public enum iGCellType { NotSet, Text, Check, CheckBox = Check, Bool }
     public enum iGBool { NotSet, True, False }
@@ -120,7 +120,14 @@ namespace TenTec.Windows.iGridLib
     public class iGTreeLines { public Color Color { get; set; } public bool Visible { get; set; } = true; }
     public class iGGroupBox { public bool Visible { get; set; } }
     public class iGScrollBar { public int Value { get; set; } public int Maximum { get; set; } public int SmallChange { get; set; } = 1; }
-    public class iGPenStyle { public int Width { get; set; } = 1; }
+    public class iGPenStyle
+    {
+        public iGPenStyle() { }
+        public iGPenStyle(Color color, int width, System.Drawing.Drawing2D.DashStyle dashStyle) { Color = color; Width = width; DashStyle = dashStyle; }
+        public int Width { get; set; } = 1;
+        public Color Color { get; set; }
+        public System.Drawing.Drawing2D.DashStyle DashStyle { get; set; }
+    }
 
     public class iGGridLines
     {
@@ -256,6 +263,7 @@ namespace TenTec.Windows.iGridLib
     public class iGDropDownListItem
     {
         public iGDropDownListItem(object value, string text) { Value = value; Text = text; }
+        public iGDropDownListItem() { }
         public object Value { get; set; }
         public string Text { get; set; }
     }
@@ -271,14 +279,14 @@ namespace TenTec.Windows.iGridLib
         public bool AutoSubstitution { get; set; }
         // As a cell's drop-down: its items looked up by value or text; the stand-in shows no list of its own.
         object IiGDropDownControl.GetItemByValue(object value, bool firstByOrder) { return Items.Find(i => Equals(i.Value, value)); }
-        object IiGDropDownControl.GetItemByText(string text) { return Items.Find(i => i.Text == text); }
+        public object GetItemByText(string text) { return Items.Find(i => i.Text == text); }
         int IiGDropDownControl.GetItemImageIndex(object item) { return -1; }
         object IiGDropDownControl.GetItemValue(object item) { return item == null ? null : ((iGDropDownListItem)item).Value; }
         Control IiGDropDownControl.GetDropDownControl(iGrid grid, Font font, Type interfaceType) { return null; }
         void IiGDropDownControl.OnShow() { }
         void IiGDropDownControl.OnShowing() { }
         void IiGDropDownControl.OnHide() { }
-        object IiGDropDownControl.SelectedItem { get; set; }
+        public object SelectedItem { get; set; }
         int IiGDropDownControl.Width { get { return 0; } }
         int IiGDropDownControl.Height { get { return 0; } }
         ImageList IiGDropDownControl.ImageList { get { return null; } }

@@ -145,6 +145,16 @@ namespace TenTec.Windows.iGridLib
         void ISupportInitialize.BeginInit() { }
         void ISupportInitialize.EndInit() { }
 
+        internal void DeselectRows(IEnumerable<iGRow> rows)
+        {
+            bool changed = false;
+            foreach (iGRow row in rows)
+                changed |= row.ClearSelected() && m_oSelected.Remove(row);
+            if (!changed) return;
+            OnSelectionChanged(EventArgs.Empty);
+            Invalidate();
+        }
+
         internal void SetSelected(iGRow row, bool selected)
         {
             if (selected) m_oSelected.Add(row); else m_oSelected.Remove(row);
@@ -379,6 +389,7 @@ namespace TenTec.Windows.iGridLib
         public iGRowType Type { get; internal set; }
         public bool Selectable { get; set; } = true;
         public bool Sortable { get; set; } = true;
+        public iGBool ReadOnly { get; set; }
         public iGRowCellCollection Cells { get; }
         public iGCell RowTextCell { get; }
         public iGCellStyle CellStyle { get; set; } = new iGCellStyle();
@@ -400,6 +411,8 @@ namespace TenTec.Windows.iGridLib
         internal int ShownHeight { get { return Height > 0 ? Height : m_oGrid.Font.Height + 4; } }
         /// <summary>The stand-in scrolls nothing, so every row counts as shown.</summary>
         public void EnsureVisible() { }
+        /// <summary>Moves the row to stand before the row now at the index (after the last row for the count).</summary>
+        public void Move(int index) { m_oGrid.Rows.Move(this, index); }
         private iGRowPattern m_oPattern;
         /// <summary>Setting a pattern gives the row the pattern's style, height, level and tree button.</summary>
         public iGRowPattern Pattern
@@ -415,6 +428,14 @@ namespace TenTec.Windows.iGridLib
                 TreeButton = value.TreeButton;
                 if (value.Key != null) Key = value.Key;
             }
+        }
+
+        /// <summary>Unselects the row without telling the grid; whether it was selected.</summary>
+        internal bool ClearSelected()
+        {
+            bool wasSelected = m_bSelected;
+            m_bSelected = false;
+            return wasSelected;
         }
 
         public bool Selected
@@ -528,6 +549,14 @@ namespace TenTec.Windows.iGridLib
             return row;
         }
 
+        internal void Move(iGRow row, int index)
+        {
+            int from = row.Index;
+            m_oRows.RemoveAt(from);
+            m_oRows.Insert(index > from ? index - 1 : index, row);
+            Renumber(0);
+        }
+
         public void RemoveAt(int index)
         {
             m_oRows[index].Selected = false;
@@ -535,9 +564,12 @@ namespace TenTec.Windows.iGridLib
             Renumber(index);
         }
 
+        /// <summary>The rows go together, then their selection with one SelectionChanged, so no handler sees a half-cleared grid.</summary>
         public void Clear()
         {
-            while (m_oRows.Count > 0) RemoveAt(m_oRows.Count - 1);
+            List<iGRow> rows = new List<iGRow>(m_oRows);
+            m_oRows.Clear();
+            m_oGrid.DeselectRows(rows);
         }
 
         public void CollapseAll() { SetExpanded(false); }
@@ -608,9 +640,10 @@ namespace TenTec.Windows.iGridLib
         public iGCellType Type { get; set; }
         public iGBool ReadOnly { get; set; }
         public iGBool Enabled { get; set; }
+        public iGBool Selectable { get; set; }
         public iGCellStyle Style { get; set; }
-        /// <summary>The list the cell drops down (an iGDropDownList or an IiGDropDownControl).</summary>
-        public object DropDownControl { get; set; }
+        /// <summary>The list the cell drops down (an iGDropDownList or another IiGDropDownControl).</summary>
+        public IiGDropDownControl DropDownControl { get; set; }
         public Type ValueType { get; set; }
         public iGBool SingleClickEdit { get; set; }
         /// <summary>A second value the cell keeps beside the shown one (sorting by it: iGSortType.ByAuxValue).</summary>
@@ -656,6 +689,7 @@ namespace TenTec.Windows.iGridLib
     {
         public iGRowTextColCells Cells { get; } = new iGRowTextColCells();
         public bool ShowWhenGrouped { get; set; }
+        public iGCellStyle CellStyle { get; set; } = new iGCellStyle();
     }
 
     public class iGRowTextColCells
@@ -687,6 +721,10 @@ namespace TenTec.Windows.iGridLib
         public iGSortItem Add(string colKey, iGSortOrder order)
         {
             return Add(Grid.Cols[colKey].Index, order, iGSortType.Default);
+        }
+        public iGSortItem Add(string colKey, iGSortOrder order, iGSortType type)
+        {
+            return Add(Grid.Cols[colKey].Index, order, type);
         }
 
         public iGSortItem Add(int colIndex, iGSortOrder order)

@@ -14,13 +14,10 @@ namespace Suite.Tests
     public class ViewGridAdapterTests
     {
         // A view as a scheduler screen hands it to the adapter: its fields, its rows, a filter on "Qty" and its sort.
-        private class View : IView
+        private class View : BaseView
         {
-            public ArrayList Fields { get; } = new ArrayList();
-            public ViewItemCollection ViewItems { get; } = new ViewItemCollection();
-            public ArrayList ViewSortFields { get; } = new ArrayList();
-            public bool DefaultSortOverridden() { return ViewSortFields.Count > 0; }
-            public bool DoesViewItemMatchFilter(ViewItem Item) { return (string)Item.Fields[1].Value != "0"; }
+            public View() : base(ViewTypes.Shipping) { }
+            public override bool DoesViewItemMatchFilter(ViewItem Item) { return (string)Item.Fields[1].Value != "0"; }
 
             public ViewItem Add(params object[] values)
             {
@@ -35,6 +32,7 @@ namespace Suite.Tests
         private class SortByQtyDescending : ISortByViewColumn, IComparer
         {
             public int SortField { get { return 1; } }
+            public Type ColumnType { get { return typeof(int); } }
             public int Compare(object x, object y) { return 0; }
         }
 
@@ -114,5 +112,42 @@ namespace Suite.Tests
             Assert.Same(byQty, grid.Columns[1].SortComparer);
             Assert.Equal(iGSortOrder.Descending, grid.Columns[1].SortOrder);
         }
-    }
+
+        // A screen's default shipping view, sorted by the column clicked and narrowed by a field's filter: the grid takes
+        // the view's sort (which answers the other way round, as the grid sorts it descending) and shows what passes.
+        [Fact]
+        public void ADefaultViewIsSortedByAColumnAndFiltered()
+        {
+            IView view = ShippingView.GenerateDefaultView(false);
+            int qty = view.Fields.Cast<ViewField>().ToList().FindIndex(f => f.Name == "Qty");
+            foreach (string quantity in new[] { "10", "3", "7" })
+            {
+                var item = new ViewItem();
+                foreach (ViewField field in view.Fields)
+                    item.Fields.Add(new ViewValue { Value = field.Name == "Qty" ? quantity : "x" });
+                view.ViewItems.Add(item);
+            }
+            Assert.True(view.Default);
+            Assert.Equal(new object[] { "Quote #", "Work Order #" }, ((BaseView)view).DefaultSortFields.Cast<ViewField>().Select(f => f.Name));
+
+            view.ClearSortColumns();
+            view.AddSortColumn(qty, SortOrder.Ascending);
+            ((ViewField)view.Fields[qty]).Filters.Add("> 5");
+            var grid = new GroupGridControl();
+            var adapter = new ShippingViewGridAdapter(grid) { AutoGroup = false };
+            adapter.LoadData(view, true);
+
+            Assert.Equal(2, grid.Rows.Count);
+            Assert.Equal(0, grid.Columns[qty].SortIndex);
+            Assert.True(grid.Columns[qty].SortComparer.Compare("3", "10") > 0);
+            view.ClearSortColumns();
+            view.AddSortColumn(qty, SortOrder.Descending);
+            Assert.True(((IComparer)view.ViewSortFields[0]).Compare("3", "10") < 0);
+
+            IView copy = view.CloneMe();
+            Assert.Empty(copy.ViewItems);
+            copy.ClearFilterColumns();
+            Assert.Single(((ViewField)view.Fields[qty]).Filters);
+        }
+}
 }

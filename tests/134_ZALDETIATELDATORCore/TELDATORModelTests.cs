@@ -124,6 +124,11 @@ namespace Suite.Tests
             Assert.True(connection.ModelB.Matches(right));
             Assert.IsType<AnchorConnectionPoint>(connection.ModelBConnectionPoint);
             Assert.Equal("Jamb", connection.ModelAConnectionPoint.ID);
+
+            // the editors work on deep copies: each child and connection end still names the model it places
+            ComplexModel copy = (ComplexModel)unit.DeepClone();
+            Assert.Equal(4, copy.Models[1].ModelBackendID);
+            Assert.Equal("Frame", copy.ModelConnections[0].ModelB.ModelID);
         }
     }
 }

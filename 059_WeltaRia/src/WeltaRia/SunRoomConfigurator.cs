@@ -78,7 +78,7 @@ namespace WeltaRia
                         Cursor.Current = Cursors.WaitCursor;
                         LIM = GetConvertor().ConvertRoomToLIMForNewLine(LIM, r, base.KeepOverRidePricing, this.KeepOverriddenCustomerPricing, base.GetConfiguratorVersion(), this.m_iNextMinorLineNumber,true, m_oAppConfigCP);
                         Cursor.Current = Cursors.Default;
-                        this.m_iReturnCode = ConfiguratorReturnCode.Ok;
+                        this.m_iReturnCode = ConfiguratorReturnCode.ok;
                     }
                     else
                     {
@@ -110,7 +110,7 @@ namespace WeltaRia
             // replaced after the editor returns OK.
             Params.LineItemMaster = LIM;
 
-            return this.m_iReturnCode == ConfiguratorReturnCode.Ok;
+            return this.m_iReturnCode == ConfiguratorReturnCode.ok;
         }
 
         public override bool EditLineItemMaster(ConfiguratorLineItemMasterParams Params)
@@ -523,7 +523,7 @@ namespace WeltaRia
                     }
 
                     AWindowGroup ignore = null;
-                    foo = WeltaRia.BusinessLogic.BusinessLogicGlobalChanges.ApplyGlobalChangesToWindowGroup(wg, parameters.UnansweredStopType, parameters.GlobalChanges, parameters.DoSideEffects, LineIDs, false, out bool wasSuccessful1, out bool madeAnyChanges1, parameters.Results, wallName, false, wg.ParadigmPlusAppConfig.ApplyGlobalChangesToInvisibleQandA, out ignore, AnsweredBy.ApplicationDefault, null, null, null).Success;
+                    foo = WeltaRia.BusinessLogic.BusinessLogicGlobalChanges.ApplyGlobalChangesToWindowGroup(wg, parameters.UnansweredStopType, parameters.GlobalChanges, parameters.DoSideEffects, LineIDs, false, out bool wasSuccessful1, out bool madeAnyChanges1, parameters.Results, wallName, false, wg.ParadigmPlusAppConfig.ApplyGlobalChangesToInvisibleQandA, ref ignore, AnsweredBy.ApplicationDefault, null, null, null).Success;
                     parameters.MadeAnyChanges = parameters.MadeAnyChanges || madeAnyChanges1;
                     parameters.WasSuccessful = parameters.WasSuccessful && wasSuccessful1;
                     if (!foo)

@@ -40,7 +40,7 @@ namespace WeltaRia
         public bool ModifyBom(ref string BomXML, Guid LineItemID)
         {
             bool result = false;
-            if (oDA.SeldaVexAppConfig.UseMultiLevelBom)
+            if (oDA.ParadigmPlusAppConfig.UseMultiLevelBom)
             {
                 FormModifyBom frm = new FormModifyBom(this.iconAppIcon, BomXML);
                 if (frm.ShowDialog() == DialogResult.OK)
@@ -84,10 +84,10 @@ namespace WeltaRia
         /// <returns></returns>
         private bool UseUXConfigurator()
         {
-            return this.UseUXConfigurator(this.oDA != null ? this.oDA.SeldaVexAppConfig : null);
+            return this.UseUXConfigurator(this.oDA != null ? this.oDA.ParadigmPlusAppConfig : null);
         }
 
-        private bool UseUXConfigurator(SeldaVexAppConfig appConfig)
+        private bool UseUXConfigurator(ParadigmPlusAppConfig appConfig)
         {
             // Stained glass mode always wins and turns off the combined screen. Otherwise the app
             // config flag or the security right is enough. With no config at all, only the
@@ -98,10 +98,10 @@ namespace WeltaRia
 
         private bool UseStepConfigurator()
         {
-            return this.UseStepConfigurator(this.oDA != null ? this.oDA.SeldaVexAppConfig : null);
+            return this.UseStepConfigurator(this.oDA != null ? this.oDA.ParadigmPlusAppConfig : null);
         }
 
-        private bool UseStepConfigurator(SeldaVexAppConfig appConfig)
+        private bool UseStepConfigurator(ParadigmPlusAppConfig appConfig)
         {
             // Same rule as UseUXConfigurator, but for the stepwise screen and its own flag and
             // security right.
@@ -114,7 +114,7 @@ namespace WeltaRia
         /// negative) and mixed mode enabled in the app config, may use ADataAccess. Every other
         /// mode gets false. In Mixed mode appConfig must not be null.
         /// </summary>
-        private bool AllowMixedDataAccessMode(SeldaVexAppConfig appConfig)
+        private bool AllowMixedDataAccessMode(ParadigmPlusAppConfig appConfig)
         {
             // We want to stay in IDataAccess mode.
             if (this.DataAccessMode == ConfiguratorDataAccessModes.ADataAccess)
@@ -142,7 +142,7 @@ namespace WeltaRia
             return false;
         }
 
-        private DataAccessModes GetDataAccessMode(SeldaVexAppConfig appConfig)
+        private DataAccessModes GetDataAccessMode(ParadigmPlusAppConfig appConfig)
         {
             switch (this.DataAccessMode)
             {
@@ -196,7 +196,7 @@ namespace WeltaRia
         /// Brands come from SQL Server exactly when the effective data access mode is Xml. This
         /// includes Mixed mode that fell back to Xml.
         /// </summary>
-        private bool ShouldLoadBrandsFromSqlServer(SeldaVexAppConfig appConfig)
+        private bool ShouldLoadBrandsFromSqlServer(ParadigmPlusAppConfig appConfig)
         {
             return this.GetDataAccessMode(appConfig) == DataAccessModes.Xml;
         }
@@ -243,7 +243,7 @@ namespace WeltaRia
                 }
                 else
                 {
-                    form.StainedGlassObj.Status = originalLIM.LineItems[0].ConfigurationStatus;
+                    form.StainedGlassObj.Status = ((CommonLibrary.Quotation.clsLineItem)originalLIM.LineItems[0]).ConfigurationStatus;
                 }
 
                 form.ShowDialog();
@@ -285,7 +285,7 @@ namespace WeltaRia
             WeltaRia.DEC.DecDialogResults decDialogResult = DecDialogResults.Cancel;
 
             windowgroup = wg;
-            BusinessLogicDEC.PerformPreEditProcessing(wg, true);
+            BusinessLogicDEC.PerformPreEditProcessing(wg, true, false);
 
             CommonLibrary.Quotation.SpecialOrderStatus status = Convertor.GetSpecialStatus(originalLIM);
             bool wasPreviouslyBooked = Convertor.LineItemWasBooked(originalLIM);
@@ -298,7 +298,7 @@ namespace WeltaRia
             // follows the group's app config.
             if (forAcceptAndCopy)
             {
-                form.PartsButtonVisible = wg.SeldaVexAppConfig.ShowPartsButton;
+                form.PartsButtonVisible = wg.ParadigmPlusAppConfig.ShowPartsButton;
                 form.AcceptNewVisible = true;
             }
 
@@ -318,7 +318,7 @@ namespace WeltaRia
 
                 if (originalLIM.LineItems.Count == 0)
                     originalLIM.AddLineItem(new CommonLibrary.Quotation.clsLineItem());
-                originalLIM.LineItems[0].ConfiguratorType = form.TypeForSwitch;
+                ((CommonLibrary.Quotation.clsLineItem)originalLIM.LineItems[0]).ConfiguratorType = form.TypeForSwitch;
                 originalLIM.ConfiguratorID = System.Guid.Empty;
             }
 
@@ -351,7 +351,7 @@ namespace WeltaRia
         {
             windowgroup = configuredUnit;
 
-            BusinessLogicDEC.PerformPreEditProcessing(configuredUnit, true);
+            BusinessLogicDEC.PerformPreEditProcessing(configuredUnit, true, false);
 
             CommonLibrary.Quotation.LineItemMasterList resultLineItemMasters = null;
 
@@ -405,13 +405,13 @@ namespace WeltaRia
             if (!originalLIM.HasAssessmentWithoutConfiguration() &&
                 originalLIM.TouchQuote.ProductId <= 0)
             {
-                tempWindowGroup = ConvertExistingLIMToWG(originalLIM, skipDraw: false);
-                BusinessLogicDEC.PerformPreEditProcessing(tempWindowGroup, true);
+                tempWindowGroup = ConvertExistingLIMToWG(originalLIM, false, TQWinAssessmentTypes.None, true);
+                BusinessLogicDEC.PerformPreEditProcessing(tempWindowGroup, true, false);
             }
 
             // The assessment group is pre-processed with false, unlike the temporary group and the
             // other edit paths, which use true.
-            BusinessLogicDEC.PerformPreEditProcessing(assessment, false);
+            BusinessLogicDEC.PerformPreEditProcessing(assessment, false, false);
             
             CommonLibrary.Quotation.clsLineItemMaster produceUpdatedLIM = originalLIM;
             
@@ -462,40 +462,40 @@ namespace WeltaRia
             }
 
             var formState = new DECGraphic.CombinedProductSelectionAndDECConfiguration(
-                                      baseLIM: null,
-                                      existingLIM: null,
-                                      configuratorSessionID: this.m_ConfigAppObject,
-                                      quote: this.m_oQuote,
-                                      allowMultiSelect: false,
-                                      bScreensRequired: this.bScreensRequired,
-                                      oDA: this.oDA,
-                                      dctDataAccess: this.m_dctDataAccess,
-                                      sToken: this.m_sToken,
-                                      iconAppIcon: this.iconAppIcon,
-                                      windowTitle: BusinessLogicDEC.GetDECFormTitle(this.oDA.SeldaVexAppConfig, this.oClientInfo),
-                                      displayMeasurementType: this.NumericDisplayParameters.DisplayMeasurementType,
-                                      fractionTolerance: this.NumericDisplayParameters.FractionTolerance,
-                                      keepOverRidePricing: this.KeepOverRidePricing,
-                                      keepOverriddenCustomerPricing: this.KeepOverriddenCustomerPricing,
-                                      uxcVersionMajor: this.GetConfiguratorVersion(),
-                                      isDealerQuoteLine: m_bIsDealerQuoteLine,
-                                      nextMinorLineNumber: this.m_iNextMinorLineNumber,
-                                      noClientStockUnits: this.m_NoClientStockUnits,
-                                      editMode: false,
-                                      assessmentFlow: false,
-                                      readOnly: this.bReadOnly,
-                                      applicationObject: this.ApplicationObject,
-                                      programmingPoints: this.ProgrammingPoints,
-                                      preferenceGroupsConfiguration: this.PreferenceGroupsConfiguration,
-                                      preferenceGroupsConfigurationXML: this.PreferenceGroupsConfigurationXML,
-                                      pAppConfigCP: this.m_oAppConfigCP,
-                                      startingWindowGroup: null,
-                                      configurationSessionPerformanceData: this.ConfigurationSessionPerformanceData,
-                                      parentWindowHandle: this.ParentWindowHandle,
-                                      clientInfo: this.oClientInfo,
-                                      withinAssessmentFlow: this.bSpecialOrderUnit,
-                                      touchQuoteParams: null,
-                                      usrConfigChangesManager: this.m_oUserConfigurationChanges,
+                                      null,
+                                      null,
+                                      this.m_ConfigAppObject,
+                                      this.m_oQuote,
+                                      false,
+                                      this.bScreensRequired,
+                                      this.oDA,
+                                      this.m_dctDataAccess,
+                                      this.m_sToken,
+                                      this.iconAppIcon,
+                                      BusinessLogicDEC.GetDECFormTitle(this.oDA.ParadigmPlusAppConfig, this.oClientInfo),
+                                      this.NumericDisplayParameters.DisplayMeasurementType,
+                                      this.NumericDisplayParameters.FractionTolerance,
+                                      this.KeepOverRidePricing,
+                                      this.KeepOverriddenCustomerPricing,
+                                      this.GetConfiguratorVersion(),
+                                      m_bIsDealerQuoteLine,
+                                      this.m_iNextMinorLineNumber,
+                                      this.m_NoClientStockUnits,
+                                      false,
+                                      false,
+                                      this.bReadOnly,
+                                      this.ApplicationObject,
+                                      this.ProgrammingPoints,
+                                      this.PreferenceGroupsConfiguration,
+                                      this.PreferenceGroupsConfigurationXML,
+                                      this.m_oAppConfigCP,
+                                      null,
+                                      this.ConfigurationSessionPerformanceData,
+                                      this.ParentWindowHandle,
+                                      this.oClientInfo,
+                                      this.bSpecialOrderUnit,
+                                      null,
+                                      this.m_oUserConfigurationChanges,
                                       ProdNodeImageOverlayRepository)
             {
                 LinesToBuild = linesToBuild,
@@ -570,40 +570,40 @@ namespace WeltaRia
             }
 
             var formState = new DECGraphic.CombinedProductSelectionAndDECConfiguration(
-                                      baseLIM: baseLIM,
-                                      existingLIM: null,
-                                      configuratorSessionID: this.m_ConfigAppObject,
-                                      quote: this.m_oQuote,
-                                      allowMultiSelect: allowMultiSelect,
-                                      bScreensRequired: this.bScreensRequired,
-                                      oDA: this.oDA,
-                                      dctDataAccess: this.m_dctDataAccess,
-                                      sToken: this.m_sToken,
-                                      iconAppIcon: this.iconAppIcon,
-                                      windowTitle: BusinessLogicDEC.GetDECFormTitle(this.oDA.SeldaVexAppConfig, this.oClientInfo),
-                                      displayMeasurementType: this.NumericDisplayParameters.DisplayMeasurementType,
-                                      fractionTolerance: this.NumericDisplayParameters.FractionTolerance,
-                                      keepOverRidePricing: this.KeepOverRidePricing,
-                                      keepOverriddenCustomerPricing: this.KeepOverriddenCustomerPricing,
-                                      uxcVersionMajor: this.GetConfiguratorVersion(),
-                                      isDealerQuoteLine: m_bIsDealerQuoteLine,
-                                      nextMinorLineNumber: this.m_iNextMinorLineNumber,
-                                      noClientStockUnits: this.m_NoClientStockUnits,
-                                      editMode: false,
-                                      assessmentFlow: false,
-                                      readOnly: this.bReadOnly,
-                                      applicationObject: this.ApplicationObject,
-                                      programmingPoints: this.ProgrammingPoints,
-                                      preferenceGroupsConfiguration: this.PreferenceGroupsConfiguration,
-                                      preferenceGroupsConfigurationXML: this.PreferenceGroupsConfigurationXML,
-                                      pAppConfigCP: this.m_oAppConfigCP,
-                                      startingWindowGroup: startingWindowGroup,
-                                      configurationSessionPerformanceData: this.ConfigurationSessionPerformanceData,
-                                      parentWindowHandle: this.ParentWindowHandle,
-                                      clientInfo: this.oClientInfo,
-                                      withinAssessmentFlow: this.bSpecialOrderUnit,
-                                      touchQuoteParams: touchQuoteParams,
-                                      usrConfigChangesManager: this.m_oUserConfigurationChanges,
+                                      baseLIM,
+                                      null,
+                                      this.m_ConfigAppObject,
+                                      this.m_oQuote,
+                                      allowMultiSelect,
+                                      this.bScreensRequired,
+                                      this.oDA,
+                                      this.m_dctDataAccess,
+                                      this.m_sToken,
+                                      this.iconAppIcon,
+                                      BusinessLogicDEC.GetDECFormTitle(this.oDA.ParadigmPlusAppConfig, this.oClientInfo),
+                                      this.NumericDisplayParameters.DisplayMeasurementType,
+                                      this.NumericDisplayParameters.FractionTolerance,
+                                      this.KeepOverRidePricing,
+                                      this.KeepOverriddenCustomerPricing,
+                                      this.GetConfiguratorVersion(),
+                                      m_bIsDealerQuoteLine,
+                                      this.m_iNextMinorLineNumber,
+                                      this.m_NoClientStockUnits,
+                                      false,
+                                      false,
+                                      this.bReadOnly,
+                                      this.ApplicationObject,
+                                      this.ProgrammingPoints,
+                                      this.PreferenceGroupsConfiguration,
+                                      this.PreferenceGroupsConfigurationXML,
+                                      this.m_oAppConfigCP,
+                                      startingWindowGroup,
+                                      this.ConfigurationSessionPerformanceData,
+                                      this.ParentWindowHandle,
+                                      this.oClientInfo,
+                                      this.bSpecialOrderUnit,
+                                      touchQuoteParams,
+                                      this.m_oUserConfigurationChanges,
                                       ProdNodeImageOverlayRepository);
 
             // The product list picker is shown only for a fresh start, with no starting group and
@@ -682,7 +682,7 @@ namespace WeltaRia
             bool allowMultiSelectParam,
             CommonLibrary.Quotation.clsLineItemMaster baseLIMObjectForNewLines,
             out CommonLibrary.Quotation.LineItemMasterList outputLineItemMasters,
-            TouchQuoteParameters touchQuoteParameters)
+            TouchQuoteParameters touchQuoteParameters = null)
         {
             m_ConfigAppObject.ConfiguratorSessionID = System.Guid.NewGuid();
             this.ConfigurationSessionPerformanceData.ConfigurationSessionID = this.m_ConfigAppObject.ConfiguratorSessionID;
@@ -696,40 +696,40 @@ namespace WeltaRia
             }
 
             var formState = new DECGraphic.CombinedProductSelectionAndDECConfiguration(
-                                      baseLIM: baseLIMObjectForNewLines,
-                                      existingLIM: originalLIM,
-                                      configuratorSessionID: this.m_ConfigAppObject,
-                                      quote: this.m_oQuote,
-                                      allowMultiSelect: allowMultiSelectParam,
-                                      bScreensRequired: this.bScreensRequired,
-                                      oDA: this.oDA,
-                                      dctDataAccess: this.m_dctDataAccess,
-                                      sToken: this.m_sToken,
-                                      iconAppIcon: this.iconAppIcon,
-                                      windowTitle: BusinessLogicDEC.GetDECFormTitle(this.oDA.SeldaVexAppConfig, this.oClientInfo),
-                                      displayMeasurementType: this.NumericDisplayParameters.DisplayMeasurementType,
-                                      fractionTolerance: this.NumericDisplayParameters.FractionTolerance,
-                                      keepOverRidePricing: this.KeepOverRidePricing,
-                                      keepOverriddenCustomerPricing: this.KeepOverriddenCustomerPricing,
-                                      uxcVersionMajor: this.GetConfiguratorVersion(),
-                                      isDealerQuoteLine: m_bIsDealerQuoteLine,
-                                      nextMinorLineNumber: this.m_iNextMinorLineNumber,
-                                      noClientStockUnits: this.m_NoClientStockUnits,
-                                      editMode: false,
-                                      assessmentFlow: false,
-                                      readOnly: this.bReadOnly,
-                                      applicationObject: this.ApplicationObject,
-                                      programmingPoints: this.ProgrammingPoints,
-                                      preferenceGroupsConfiguration: this.PreferenceGroupsConfiguration,
-                                      preferenceGroupsConfigurationXML: this.PreferenceGroupsConfigurationXML,
-                                      pAppConfigCP: this.m_oAppConfigCP,
-                                      startingWindowGroup: wg,
-                                      configurationSessionPerformanceData: this.ConfigurationSessionPerformanceData,
-                                      parentWindowHandle: this.ParentWindowHandle,
-                                      clientInfo: this.oClientInfo,
-                                      withinAssessmentFlow: this.bSpecialOrderUnit,
-                                      touchQuoteParams: touchQuoteParameters,
-                                      usrConfigChangesManager: this.m_oUserConfigurationChanges,
+                                      baseLIMObjectForNewLines,
+                                      originalLIM,
+                                      this.m_ConfigAppObject,
+                                      this.m_oQuote,
+                                      allowMultiSelectParam,
+                                      this.bScreensRequired,
+                                      this.oDA,
+                                      this.m_dctDataAccess,
+                                      this.m_sToken,
+                                      this.iconAppIcon,
+                                      BusinessLogicDEC.GetDECFormTitle(this.oDA.ParadigmPlusAppConfig, this.oClientInfo),
+                                      this.NumericDisplayParameters.DisplayMeasurementType,
+                                      this.NumericDisplayParameters.FractionTolerance,
+                                      this.KeepOverRidePricing,
+                                      this.KeepOverriddenCustomerPricing,
+                                      this.GetConfiguratorVersion(),
+                                      m_bIsDealerQuoteLine,
+                                      this.m_iNextMinorLineNumber,
+                                      this.m_NoClientStockUnits,
+                                      false,
+                                      false,
+                                      this.bReadOnly,
+                                      this.ApplicationObject,
+                                      this.ProgrammingPoints,
+                                      this.PreferenceGroupsConfiguration,
+                                      this.PreferenceGroupsConfigurationXML,
+                                      this.m_oAppConfigCP,
+                                      wg,
+                                      this.ConfigurationSessionPerformanceData,
+                                      this.ParentWindowHandle,
+                                      this.oClientInfo,
+                                      this.bSpecialOrderUnit,
+                                      touchQuoteParameters,
+                                      this.m_oUserConfigurationChanges,
                                       ProdNodeImageOverlayRepository)
             {
                 DisplayWarrantyInfo = this.DisplayWarrantyInfo,

@@ -149,7 +149,7 @@ namespace WeltaRia
             // sTmpError is null, so the configuration's valid.  
             var oBMInfo = oBMSession.GetBuildMoreInfo();
             String msg_OnBMBtnClick = string.Empty;
-            if (!oBMInfo.ValidateQuestions(ref msg_OnBMBtnClick))
+            if (!oBMInfo.ValidateQuestions(out msg_OnBMBtnClick))
             {
                 MessageBox.Show(msg_OnBMBtnClick, Strings.BuildMore);
                 return false;
@@ -167,7 +167,7 @@ namespace WeltaRia
                     if ((m_ConfigAppObject != null) && m_ConfigAppObject.RecordPerformanceData && (AddPerformanceDataStatic.AddPerformanceDataObject != null))
                     {
                         AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtBuildMoreStart, DateTime.Now, TimedInfoOperation.ConfiguratorNewQuickProject, true, 
-							CommonLibrary.ConfiguratorTypes.WindowDoor, Windowset.GetIdentifierForWindowSetList(oBMSession.WindowGroup.WindowSets), ((m_ConfigAppObject == null) ? -1 : m_ConfigAppObject.ConfiguratorSessionID), this.UseUXConfigurator(), oBMSession.WindowGroup.DataAccess.CurrentBrandID);
+							CommonLibrary.ConfiguratorTypes.WindowDoor, Windowset.GetIdentifierForWindowSetList(oBMSession.WindowGroup.WindowSets), ((m_ConfigAppObject == null) ? Guid.Empty : m_ConfigAppObject.ConfiguratorSessionID), this.UseUXConfigurator(), oBMSession.WindowGroup.DataAccess.CurrentBrandID);
                     }
                 }
             }
@@ -251,7 +251,7 @@ namespace WeltaRia
                 if (oLineItemMaster.TouchQuote != null)
                     initialProductId = oLineItemMaster.TouchQuote.ProductId;
                 var result = BusinessLogicGlobalChanges.ApplyGlobalChangesToWindowGroup(oWindowGroup, parameters.UnansweredStopType, parameters.GlobalChanges, 
-                    parameters.DoSideEffects, oLineIDs, false, ref bSuccess, ref bMadeAnyChanges, parameters.Results, null, false, 
+                    parameters.DoSideEffects, oLineIDs, false, out bSuccess, out bMadeAnyChanges, parameters.Results, null, false, 
                     oWindowGroup.ParadigmPlusAppConfig.ApplyGlobalChangesToInvisibleQandA, ref newWGToAssess, AnsweredBy.SpecialEvent, m_dctDataAccess,
                     this.ApplicationObject, m_ConfigAppObject, initialProductId);
                 

@@ -60,7 +60,7 @@ namespace WeltaRia
 			// Holders of AllowHardLimitations skip the whole limitation error check further down,
 			// so limitation messages never fail the change for them.
 			bool hasHardLimitatoinOverrideSecurity = ValidateSecurity("AllowHardLimitations");
-			var eStopTypeForReturn = StopTypeEnum.Normal;
+			var eStopTypeForReturn = StopTypeEnum.None;
 			try
 			{
 				// The flag is switched on here and switched off in the finally block, so every
@@ -652,7 +652,7 @@ namespace WeltaRia
 
 						// DoNotSendToOrders overrides only a Normal stop type on the line.
 						// Incomplete always overrides whatever stop type the line has.
-						if (eStopTypeForReturn == StopTypeEnum.DoNotSendToOrders && oLIM.StopType == StopTypeEnum.Normal || eStopTypeForReturn == StopTypeEnum.Incomplete)
+						if (eStopTypeForReturn == StopTypeEnum.DoNotSendToOrders && oLIM.StopType == StopTypeEnum.None || eStopTypeForReturn == StopTypeEnum.Incomplete)
 						{
 							oLIM.StopType = eStopTypeForReturn;
 						}

@@ -199,10 +199,10 @@ namespace WeltaRia
                             parameters.Worker,
                             null,
                             parameters2,
-                            ref qaPairs,
-                            ref failedDimensions,
-                            ref nomenclatureFailureMessages,
-                            ref nomenclatureProductAlreadyProcessed) != null)
+                            out qaPairs,
+                            out failedDimensions,
+                            out nomenclatureFailureMessages,
+                            out nomenclatureProductAlreadyProcessed) != null)
                         {
                             results.Add(result1);
                         }
@@ -252,7 +252,7 @@ namespace WeltaRia
                     // This may replace changedWindowGroup with a group for the result's brand. The
                     // current brand is then switched to match it before the windowset is
                     // retrieved.
-                    oBLAddForm.VerifyWindowGroup(result0.BrandID, ref changedWindowGroup, ref productSelectionNeedsOK2, windowgroup);
+                    oBLAddForm.VerifyWindowGroup(result0.BrandID, ref changedWindowGroup, out productSelectionNeedsOK2, windowgroup);
                     SwitchCurrentBrand(changedWindowGroup.DataAccess);
                     AWindowset matchWindowset = oBLAddForm.RetrieveChosenWindowsetObject(result0.WindowSetID,
                                                                                          result0.BrandID, null, false, false);
@@ -289,7 +289,7 @@ namespace WeltaRia
                     {
                         // This is the automatic path: the product is added and validated without
                         // showing any UI.
-                        oBLAddForm.RunLogicForWindowSetAdd(ref productSelectionNeedsOK2, ref changedWindowGroup, matchWindowset, EUnitType.StandardUnit, null, Guid.Empty, null);
+                        oBLAddForm.RunLogicForWindowSetAdd(out productSelectionNeedsOK2, ref changedWindowGroup, matchWindowset, EUnitType.StandardUnit, null, Guid.Empty, null);
                         oBLAddForm.PerformMullValidation(changedWindowGroup, matchWindowset);
 
                         if (parameters.Worker != null && parameters.Worker.CancellationPending)
@@ -305,7 +305,7 @@ namespace WeltaRia
                         // with those messages passed in.
                         BusinessLogicDEC.BetweenInitialProductSelectionAndDEC(changedWindowGroup,
                                                                      nomenclatureWindowGroup,
-                                                                     ref limitationNomenclature,
+                                                                     out limitationNomenclature,
                                                                       //TASK 1122 : DEC - Failure Message clean-up
                                                                      false,
                                                                      ref fractionalFailures, ref totalFailures, NomenclatureRoles.None, null, null, false);

@@ -126,7 +126,7 @@ namespace WeltaRia
             }
             // This uses the first windowset of the current group, so a product must already be
             // loaded.
-            afBL.RunLogicForWindowSetAdd(ref ForceApply, ref wg, windowgroup.WindowSets[0], EUnitType.None, new ZALDETIA.Quotation.Standard(), Guid.Empty, null);
+            afBL.RunLogicForWindowSetAdd(out ForceApply, ref wg, windowgroup.WindowSets[0], EUnitType.None, new Standard(), Guid.Empty, null);
             afBL.PerformMullValidation(wg, windowgroup.WindowSets[0]);
             wg.DrawMe();
             wg.GrilleEngine.SetupSteps();
@@ -202,7 +202,7 @@ namespace WeltaRia
 
                 // The library fills the two required-answer dictionaries on oParms. These required
                 // answers are applied before the caller's own custom answers.
-                oDA.GetLibrary().GetRequiredCustomDimensionAnswersForPKTesting(oParms);
+                ((MIREVELLibrary)oDA.GetLibrary()).GetRequiredCustomDimensionAnswersForPKTesting(oParms);
 
                 foreach (KeyValuePair<Dimension, Answer> pair in oParms.RequiredWindowDimensionAnswers)
                 {
@@ -386,7 +386,7 @@ namespace WeltaRia
             //Turn off error suppression for PK erroring
             ModfifyPkErrorXML(true);
 
-            MIREVELLibrary lib = oDA.GetLibrary();
+            MIREVELLibrary lib = (MIREVELLibrary)oDA.GetLibrary();
             CustomDimension custDim = new CustomDimension();
 
             if (NewWindowGroupFromWSID(windowsetId))  //assume always called with a brand new WindowSetId

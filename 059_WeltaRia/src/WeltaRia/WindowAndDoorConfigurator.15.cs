@@ -216,7 +216,7 @@ namespace WeltaRia
                                                                        Unit,
                                                                        ignoreLimitations,
                                                                        Windowgroup.ParadigmPlusAppConfig.ApplyGlobalChangesToInvisibleQandA,
-                                                                       out outWindowGroup,
+                                                                       ref outWindowGroup,
                                                                        AnsweredBy.ApplicationObject).Success;
         }
 
@@ -249,7 +249,7 @@ namespace WeltaRia
 
             BusinessLogicWrapping = new BusinessLogicWrapping(m_ConfigAppObject, true);
 
-            ItemBusinessLogic = new ItemBusinessLogic(DataAccessDictionary, oDA.ParadigmPlusAppConfig);
+            ItemBusinessLogic = new ItemBusinessLogic(DataAccessDictionary, oDA.ParadigmPlusAppConfig, this.ApplicationObject);
         }
 
 

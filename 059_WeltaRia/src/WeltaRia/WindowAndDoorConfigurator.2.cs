@@ -158,13 +158,13 @@ namespace WeltaRia
 		public bool UpdateWindowStandard2(ref string sXML, ref float Height, ref float Width, ref int HashCode, int WID, Guid GroupID)
 		{
 			var w = (AWindow)oDA.GetWindow(WID, null);
-			string messages = w.LoadSerialization(sXML);  // serialization has to be sent as a valid XML document
+			string messages = w.LoadSerialization(sXML, false);  // serialization has to be sent as a valid XML document
 			messages = "<messages>" + messages + "</messages>";
 			var filter = new clsWindowStandardSerializeFilter(w, new ArrayList(), (StandardGroupQuestions)oDA.GetStandardGroup(GroupID));
 			filter.Filter();
 			// Only sXML and HashCode are written back. Height and Width keep their input values,
 			// and the result is always true.
-			sXML = w.GetSerialization(true);
+			sXML = w.GetSerialization(true, false);
 			HashCode = w.CalculateWindowStandardHashCode(GroupID);
 			return true;
 		}
@@ -183,7 +183,7 @@ namespace WeltaRia
 		public bool UpdateWindowSetStandard(ref string sXML, ref float Height, ref float Width, ref int HashCode, int WSID)
 		{
 			var w = (AWindowset)oDA.GetWindowSet(WSID);
-			w.LoadStandardSerialization(sXML, true);
+			w.LoadStandardSerialization(sXML, true, null);
 			// As with windows, only sXML and HashCode are written back, and the result is always
 			// true.
 			sXML = w.GetStandardSerialization();
@@ -493,7 +493,7 @@ namespace WeltaRia
 			if (ret.HasValue && ret.Value)
 			{
 				CommonQAManagement.Interrogator2Q.UpdateLegacyCommonStructures(wg, false, true);
-				Form frm = CreateDec(null, wg, false, false, 0, false, false, false, iconAppIcon);
+				Form frm = (Form)CreateDec(null, wg, false, false, 0, false, false, false, iconAppIcon);
 
 				// This is used to display the designer produced form. Required to get Labels to display their text.
 				frm.ShowDialog();
@@ -545,7 +545,7 @@ namespace WeltaRia
 						filter.Filter();
 
 						// get the serialzied window
-						string sSerial = firstWindow.GetSerialization(true);
+						string sSerial = firstWindow.GetSerialization(true, false);
 						// The hash is taken after filtering, so it covers the same answers as the
 						// stored serialization.
 						int HashCode = firstWindow.CalculateWindowStandardHashCode(GroupID);
@@ -619,7 +619,7 @@ namespace WeltaRia
 			wg.LoadGrillesTruncations(false);
 
             CommonQAManagement.Interrogator2Q.UpdateLegacyCommonStructures(wg, false, true);
-			Form frm = CreateDec(null, wg, false, false, 0, false, false, false, iconAppIcon);
+			Form frm = (Form)CreateDec(null, wg, false, false, 0, false, false, false, iconAppIcon);
 
 			// This is used to display the designer produced form. Required to get Labels to display their text.
 			frm.ShowDialog();
@@ -661,7 +661,7 @@ namespace WeltaRia
 					// filter please
 					var filter = new clsWindowStandardSerializeFilter(firstWindow, oALAllowedGuids, (StandardGroupQuestions)oDA.GetStandardGroup(GroupID));
 					filter.Filter();
-					string sSerial = firstWindow.GetSerialization(true);
+					string sSerial = firstWindow.GetSerialization(true, false);
 					int HashCode = firstWindow.CalculateWindowStandardHashCode(GroupID);
 					float fltWidth = firstWindow.Width;
 					float fltHeight = firstWindow.Height;
@@ -707,7 +707,7 @@ namespace WeltaRia
 			if (ret.HasValue && ret.Value)
 			{
 				CommonQAManagement.Interrogator2Q.UpdateLegacyCommonStructures(wg, false, true);
-				Form frm = CreateDec(null, wg, false, false, 0, false, false, false, iconAppIcon);
+				Form frm = (Form)CreateDec(null, wg, false, false, 0, false, false, false, iconAppIcon);
 
 				// This is used to display the designer produced form. Required to get Labels to display their text.
 				frm.ShowDialog();
@@ -743,10 +743,10 @@ namespace WeltaRia
             AWindowGroup wg = (AWindowGroup)GetWindowGroup();
 			wg.Context = WindowGroupContexts.WebWindowSetStandardEdit;
 			// The group is rebuilt from the serialization passed in.
-			wg.LoadSerialization(Serialization);
+			wg.LoadSerialization(Serialization, false);
 
 			CommonQAManagement.Interrogator2Q.UpdateLegacyCommonStructures(wg, false, true);
-			Form frm = CreateDec(null, wg, false, false, 0, false, false, false, iconAppIcon);
+			Form frm = (Form)CreateDec(null, wg, false, false, 0, false, false, false, iconAppIcon);
 
 			// This is used to display the designer produced form. Required to get Labels to display their text.
 			frm.ShowDialog();
@@ -785,7 +785,7 @@ namespace WeltaRia
 			if (ret.HasValue && ret.Value)
 			{
 				CommonQAManagement.Interrogator2Q.UpdateLegacyCommonStructures(wg, false, true);
-				Form frm = CreateDec(null, wg, false, true, 0, false, false, false, iconAppIcon);
+				Form frm = (Form)CreateDec(null, wg, false, true, 0, false, false, false, iconAppIcon);
 
 				// This is used to display the designer produced form. Required to get Labels to display their text.
 				frm.ShowDialog();
@@ -804,7 +804,7 @@ namespace WeltaRia
 						if (GroupID.HasValue)
 						{
 							// get the serialzied window
-							int HashCode = ws.CalculateWindowSetStandardHashCode(GroupID.Value);
+							int HashCode = ws.CalculateWindowSetStandardHashCode(GroupID.Value, false);
 							float fltWidth = ws.Width;
 							float fltHeight = ws.Height;
 							string Name = "Display Name" + ws.WSID.ToString() + " " + new Random(100).Next(10000).ToString();
@@ -884,11 +884,11 @@ namespace WeltaRia
 			else
 			{
 				var sStandard = oDA.GetWindowSetStandard(StandardID);
-				applyStandard.ApplyStandardToWindowSet(ws, sStandard, oDA);
+				applyStandard.ApplyStandardToWindowSet(ws, sStandard, oDA, false, false, null);
 			}
 
 			CommonQAManagement.Interrogator2Q.UpdateLegacyCommonStructures(wg, false, true);
-			Form frm = CreateDec(null, wg, false, !GroupID.HasValue, 0, false, false, false, iconAppIcon);
+			Form frm = (Form)CreateDec(null, wg, false, !GroupID.HasValue, 0, false, false, false, iconAppIcon);
 
 			// This is used to display the designer produced form. Required to get Labels to display their text.
 			frm.ShowDialog();
@@ -900,7 +900,7 @@ namespace WeltaRia
 				if (GroupID.HasValue)
 				{
 					// get the serialzied window
-					int HashCode = ws.CalculateWindowSetStandardHashCode(GroupID.Value);
+					int HashCode = ws.CalculateWindowSetStandardHashCode(GroupID.Value, false);
 					float fltWidth = ws.Width;
 					float fltHeight = ws.Height;
 					string fltName = Name;

@@ -25,7 +25,7 @@ namespace WeltaRia
             int iKey = 0;
 
             Cursor.Current = Cursors.WaitCursor;
-            AWindowGroup oWindowGroup = oDA.GetWindowGroupStandardObject();
+            AWindowGroup oWindowGroup = (AWindowGroup)oDA.GetWindowGroupStandardObject();
             oWindowGroup.LineItemMasterID = lineItemMasterID;
             // The group starts with no window sets and no mull groups, so the selector fills it
             // from scratch.
@@ -33,7 +33,7 @@ namespace WeltaRia
             oWindowGroup.mullWindowGroups = null;
 
             UI.ProductSelectionForm oProductSelector = new UI.ProductSelectionForm(oWindowGroup, false, false
-                , new ApplicationConfiguration.ProductSelectionFormParameters(NumericDisplayParameters));
+                , m_iToken, NumericDisplayParameters, m_ConfigAppObject, false, iconAppIcon, ParentWindowHandle);
             Cursor.Current = Cursors.Default;
 
 
@@ -47,7 +47,7 @@ namespace WeltaRia
                 // Apply price preferences.
                 oDA.ApplyPreferences(oWindowGroup, ref iKey);
 
-                Q2CommonCalculations.UpdateLegacyCommonStructures(oWindowGroup, false, false);
+                CommonQAManagement.Interrogator2Q.UpdateLegacyCommonStructures(oWindowGroup, false, false);
 
                 // Configure the unit.
                 DEC.SGConfigureShape oSGConfigForm = new DEC.SGConfigureShape(ref oWindowGroup, oDA, oDA.ParadigmPlusAppConfig);
@@ -77,7 +77,7 @@ namespace WeltaRia
             else
             {
                 // Get a stained glass window set instead of a series window set.
-                AWindowset oWindowset = oDA.GetWindowSet(oDA.ParadigmPlusAppConfig.RunStainedGlassOnlyUnit, false);
+                AWindowset oWindowset = (AWindowset)oDA.GetWindowSet(oDA.ParadigmPlusAppConfig.RunStainedGlassOnlyUnit, false);
 
                 // Set the frame type to "Without Existing Frame"
                 foreach (Question oQuestion in oWindowset.LayoutQuestions)
@@ -205,7 +205,7 @@ namespace WeltaRia
             oPKData.PurgeUnUsedMRURecords();
             oPKData.CalculateMRUNumbers();
             oPKData.ClearClassVariables();
-            if ((oDA.ParadigmPlusAppConfig.LogPKCacheUsage & CommonLibrary.PKCacheLogTypes.MRUContents) == CommonLibrary.PKCacheLogTypes.MRUContents)
+            if (((CommonLibrary.PKCacheLogLevels)oDA.ParadigmPlusAppConfig.LogPKCacheUsage & CommonLibrary.PKCacheLogLevels.MRUContents) == CommonLibrary.PKCacheLogLevels.MRUContents)
             {
                 LogPKCacheCounts(oPKData);
             }

@@ -286,7 +286,7 @@ namespace WeltaRia
                                 {
                                     if (AddPerformanceDataStatic.AddPerformanceDataObject != null)
                                     {
-                                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(perfStartDatestamp, DateTime.Now, TimedInfoOperation.UpdatePricingLineItem, true, ConfiguratorTypes.WindowandDoorConfigurator, Windowset.GetIdentifierForWindowSetList(windowgroup.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), windowgroup.DataAccess.CurrentBrandID);
+                                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(perfStartDatestamp, DateTime.Now, TimedInfoOperation.UpdatePricingLineItem, true, ConfiguratorTypes.WindowAndDoorConfigurator, Windowset.GetIdentifierForWindowSetList(windowgroup.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), windowgroup.DataAccess.CurrentBrandID);
                                     }
                                 }
 
@@ -560,8 +560,8 @@ namespace WeltaRia
                 {
                     if (AddPerformanceDataStatic.AddPerformanceDataObject != null)
                     {
-                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.EditWindowGroup, true, ConfiguratorTypes.WindowandDoorConfigurator, Windowset.GetIdentifierForWindowSetList(editWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), editWG.DataAccess.CurrentBrandID);
-                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.EditWindowGroup_Datebase, true, ConfiguratorTypes.WindowandDoorConfigurator, Windowset.GetIdentifierForWindowSetList(editWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), editWG.DataAccess.CurrentBrandID);
+                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.EditWindowGroup, true, ConfiguratorTypes.WindowAndDoorConfigurator, Windowset.GetIdentifierForWindowSetList(editWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), editWG.DataAccess.CurrentBrandID);
+                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.EditWindowGroup_Datebase, true, ConfiguratorTypes.WindowAndDoorConfigurator, Windowset.GetIdentifierForWindowSetList(editWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), editWG.DataAccess.CurrentBrandID);
                     }
                 }
 
@@ -570,16 +570,16 @@ namespace WeltaRia
                     if (!bUseUXC)
                     {
                         Cursor.Current = Cursors.WaitCursor;
-                        BusinessLogicQandA.SavePreferenceChanges(editWG, m_ConfigAppObject, PreferenceGroupsConfiguration, PreferenceGroupsConfigurationXML);
+                        BusinessLogic.BusinessLogicQandA.SavePreferenceChanges(editWG, m_ConfigAppObject, PreferenceGroupsConfiguration, PreferenceGroupsConfigurationXML);
 
-                        resultLIM = GetConvertor().ConvertWGToLIMForEditLine(oLIM, editWG, pricingResult, m_oAppConfigCP, bKeepOverRidePricing, m_bKeepOverriddenCustomerPricing, GetConfiguratorVersion(), ShowSpecialOrderForm, WeltaRia.DECGraphic.DecGraphicResources.Strings.SpecialDescription, m_iNextMinorLineNumber, default(ZALDETIA.CommonLibrary.InitialConfigurationMethods), DisplayWarrantyInfo);
+                        resultLIM = GetConvertor().ConvertWGToLIMForEditLine(oLIM, editWG, pricingResult, m_oAppConfigCP, bKeepOverRidePricing, m_bKeepOverriddenCustomerPricing, GetConfiguratorVersion(), ShowSpecialOrderForm, WeltaRia.DECGraphic.DecGraphicResources.Strings.SpecialDescription, m_iNextMinorLineNumber, default(ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods), DisplayWarrantyInfo);
 
 
                         if (!bUseUXC && m_ConfigAppObject != null && m_ConfigAppObject.RecordPerformanceData)
                         {
                             if (AddPerformanceDataStatic.AddPerformanceDataObject != null)
                             {
-                                AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.EditWindowGroup_Conversion, true, ConfiguratorTypes.WindowandDoorConfigurator, Windowset.GetIdentifierForWindowSetList(editWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), editWG.DataAccess.CurrentBrandID);
+                                AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.EditWindowGroup_Conversion, true, ConfiguratorTypes.WindowAndDoorConfigurator, Windowset.GetIdentifierForWindowSetList(editWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), editWG.DataAccess.CurrentBrandID);
                             }
                         }
                         if (editWG.ForceQuoteSpecialOrderApproval != ZALDETIA.CommonLibrary.QuoteSpecialOrderApprovalChanges.Unchanged)

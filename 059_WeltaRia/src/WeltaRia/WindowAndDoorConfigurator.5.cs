@@ -235,7 +235,7 @@ namespace WeltaRia
                         loadAssessmentConfiguration = TQWinAssessmentTypes.Plenum;
                     }
 
-                    ConvertLIMToWGParams convertOptions = new ConvertLIMToWGParams
+                    BusinessLogic.ConvertLIMToWGParams convertOptions = new BusinessLogic.ConvertLIMToWGParams
                     {
                         LoadAssessmentConfiguration = loadAssessmentConfiguration,
                         DataAccess = oLoadAssessmentDataAccess,
@@ -387,7 +387,7 @@ namespace WeltaRia
         /// A new line is built when there is no original line. Otherwise the original is updated as
         /// an existing line. A null window group gives false and a null output.
         /// </summary>
-        public bool GenerateLineItemMaster(AWindowGroup oWG, out clsLineItemMaster OutputLine, clsLineItemMaster oOriginalLine)
+        public bool GenerateLineItemMaster(AWindowGroup oWG, out clsLineItemMaster OutputLine, clsLineItemMaster oOriginalLine = null)
         {
             bool bResult = false;
             OutputLine = null;
@@ -476,7 +476,7 @@ namespace WeltaRia
         {
             ArrayList holder = new ArrayList();
             WeltaRia.BusinessLogic.Convertor oConvertor = GetConvertor();
-            ConvertLIMToWGParams convParams = new ConvertLIMToWGParams { DataAccess = oDA, ScreensRequired = bScreensRequired, ParentConfiguratorType = ParentConfiguratorType, UpdateTheWorld = true };
+            BusinessLogic.ConvertLIMToWGParams convParams = new BusinessLogic.ConvertLIMToWGParams { DataAccess = oDA, ScreensRequired = bScreensRequired, ParentConfiguratorType = ParentConfiguratorType, UpdateTheWorld = true };
             AWindowGroup oGrp = oConvertor.ConvertConfigToWG(UnitConfiguration, convParams);
             return GetPrimeContainers(oGrp, DrawSection);
         }
@@ -527,7 +527,7 @@ namespace WeltaRia
         /// </summary>
         public void InitializeNoDomain(InitializeNoDomainParams inputParams)
         {
-            PreferencesList lPrefs = null;
+            clsPreferencesList lPrefs = null;
             string ParadigmPlusConfigFileOverridePath = null;
             if (inputParams != null)
             {
@@ -887,7 +887,7 @@ namespace WeltaRia
 
             moClassFactory.Initialize(false, null, pkLocation, null, FilePaths.ConfiguratorPath,
                 m_alPKDLLList, Convert.ToInt32(m_eCompiledPKDLLTypes), m_oPKDataCache, (object)m_lBrands,
-                pkversionnum, false, false, null, false, false, appConfig.LogPKCacheUsage, false);
+                pkversionnum, false, false, null, false, false, (CommonLibrary.PKCacheLogLevels)appConfig.LogPKCacheUsage, false);
         }
 
     }

@@ -981,7 +981,7 @@ namespace WeltaRia
                 if (Directory.Exists(PPPath))
                 {
                     // next compare appPath structure for a local database for the main company
-                    SKULocalDataAccess oSKUDA = new SKULocalDataAccess();
+                    ZALDETIA.LocalDataAccess.SKULocalDataAccess oSKUDA = new ZALDETIA.LocalDataAccess.SKULocalDataAccess();
                     oSKUDA.Initialize(AppMDBPath, oClientInfo, m_oAppConfigCP);
                     m_oSKUDA = oSKUDA;
                 }

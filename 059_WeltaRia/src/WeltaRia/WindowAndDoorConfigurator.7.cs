@@ -87,7 +87,7 @@ namespace WeltaRia
             return newLIM;
         }
 
-        private clsLineItemMaster ConvertWGToLIMForExistingLine(clsLineItemMaster oldLIM, AWindowGroup wg, bool priceLockingFlag, bool generateGroupings, bool syncSpecialOrderBOM, bool generateSpecialBOM, bool copyLM, bool combinedUpdateAndChangeForAlternate, bool generateBOMForClientMachine, InitialConfigurationMethods updatedConfigurationMethod, bool forBOMGeneration, AWindowGroup assessment, bool primaryWindowGroupIsAssessment)
+        private clsLineItemMaster ConvertWGToLIMForExistingLine(clsLineItemMaster oldLIM, AWindowGroup wg, bool priceLockingFlag, bool generateGroupings, bool syncSpecialOrderBOM, bool generateSpecialBOM, bool copyLM, bool combinedUpdateAndChangeForAlternate, bool generateBOMForClientMachine = false, InitialConfigurationMethods updatedConfigurationMethod = InitialConfigurationMethods.NA, bool forBOMGeneration = false, AWindowGroup assessment = null, bool primaryWindowGroupIsAssessment = false)
         {
             clsLineItemMaster result =
                 GetConvertor().ConvertWGToLIMForExistingLine(oldLIM, wg, priceLockingFlag, generateGroupings, syncSpecialOrderBOM,
@@ -206,45 +206,45 @@ namespace WeltaRia
         }
 
         private ConfigurationSessionParameters CreateSessionParameters(clsLineItemMaster baseLIM, clsLineItemMaster editLIM, AWindowGroup windowGroup, bool addingStandard, bool addingWindowSetStandard, bool allowMultiSelect,
-            TouchQuoteParameters touchQuoteParams, bool usingProductList, GlobalChangeList preferences, PresetDimensionParameters presetDimensionParams, bool skipTryAnswerProductSelectionWhenNoChoice)
+            TouchQuoteParameters touchQuoteParams = null, bool usingProductList = false, GlobalChangeList preferences = null, PresetDimensionParameters presetDimensionParams = null, bool skipTryAnswerProductSelectionWhenNoChoice = false)
         {
             var sessionParams = new ConfigurationSessionParameters(
-                baseLineItemMaster: baseLIM, 
-                editLineItemMaster: editLIM, 
-                wizardInfo: m_ConfigAppObject, 
-                quote: m_oQuote,
-                allowMultiSelect: allowMultiSelect, 
-                editing: bScreensRequired, 
-                dataAccess: oDA, 
-                multiBrandDataAccess: m_dctDataAccess, 
-                sToken: m_sToken,
-                manufacturerMeasurementType: NumericDisplayParameters.DisplayMeasurementType, 
-                fractionTolerance: NumericDisplayParameters.FractionTolerance,
-                keepOverRidePricing: bKeepOverRidePricing, 
-                keepOverridenCustomerPricing: KeepOverriddenCustomerPricing, 
-                configuratorVersion: GetConfiguratorVersion(),
-                dealerQuote: m_bIsDealerQuoteLine, 
-                nextLineNumber: m_iNextMinorLineNumber, 
-                noClientStockUnits: m_NoClientStockUnits, 
-                addingStandard: addingStandard, 
-                addingWindowSetStandard: addingWindowSetStandard, 
-                readOnly: bReadOnly,
-                applicationObject: this.ApplicationObject, 
-                programmingPoints: this.ProgrammingPoints,
-                preferenceGroups: this.PreferenceGroupsConfiguration,
-                preferenceGroupsXML: this.PreferenceGroupsConfigurationXML,
-                appConfig: m_oAppConfigCP, 
-                initialWindowGroup: windowGroup, 
-                performanceData: ConfigurationSessionPerformanceData, 
-                clientInfo: this.oClientInfo, 
-                specialOrderUnit: bSpecialOrderUnit,
-                touchQuoteParameters: touchQuoteParams, 
-                userConfigChanges: UserConfigurationChanges,
-                prodNodeImageOverlayRepository: ProdNodeImageOverlayRepository,
-                usingProductList: usingProductList, 
-                preferenceSelections: preferences,
-                initialPresetDimensionParameters: presetDimensionParams,
-                theSkipTryAnswerProductSelectionWhenNoChoice: skipTryAnswerProductSelectionWhenNoChoice) 
+                baseLIM, 
+                editLIM, 
+                m_ConfigAppObject, 
+                m_oQuote,
+                allowMultiSelect, 
+                bScreensRequired, 
+                oDA, 
+                m_dctDataAccess, 
+                m_sToken,
+                NumericDisplayParameters.DisplayMeasurementType, 
+                NumericDisplayParameters.FractionTolerance,
+                bKeepOverRidePricing, 
+                KeepOverriddenCustomerPricing, 
+                GetConfiguratorVersion(),
+                m_bIsDealerQuoteLine, 
+                m_iNextMinorLineNumber, 
+                m_NoClientStockUnits, 
+                addingStandard, 
+                addingWindowSetStandard, 
+                bReadOnly,
+                this.ApplicationObject, 
+                this.ProgrammingPoints,
+                this.PreferenceGroupsConfiguration,
+                this.PreferenceGroupsConfigurationXML,
+                m_oAppConfigCP, 
+                windowGroup, 
+                ConfigurationSessionPerformanceData, 
+                this.oClientInfo, 
+                bSpecialOrderUnit,
+                touchQuoteParams, 
+                UserConfigurationChanges,
+                ProdNodeImageOverlayRepository,
+                usingProductList, 
+                preferences,
+                presetDimensionParams,
+                skipTryAnswerProductSelectionWhenNoChoice) 
                 { UpdateAssessmentBasedOnConfiguration = UpdateAssessmentBasedOnConfiguration };
 
             return sessionParams;
@@ -268,7 +268,7 @@ namespace WeltaRia
                 String ImagesPath = String.Empty;
                 if (useProjectsFolder)
                 {
-                    ImagesPath = Constants.GeneralConstants.DEBUGProjectsDirectory + "Zaldetia\\Configurators\\Parts\\Configurator\\Images\\";
+                    ImagesPath = CommonLibrary.Constants.GeneralConstants.DEBUGProjectsDirectory + "Zaldetia\\Configurators\\Parts\\Configurator\\Images\\";
                 }
                 else
                 {
@@ -320,7 +320,7 @@ namespace WeltaRia
                 String partsConfiguratorDB;
                 if (useProjectsFolder)
                 {
-                    partsConfiguratorDB = Constants.GeneralConstants.DEBUGProjectsDirectory + "Zaldetia\\Configurators\\Parts\\Configurator\\Database\\ParadigmPlusParts.mdb";
+                    partsConfiguratorDB = CommonLibrary.Constants.GeneralConstants.DEBUGProjectsDirectory + "Zaldetia\\Configurators\\Parts\\Configurator\\Database\\ParadigmPlusParts.mdb";
                 }
                 else
                 {
@@ -339,9 +339,9 @@ namespace WeltaRia
             // Null means no custom brand restriction from programming points. It is returned
             // whenever programming points, the quote or the application object is missing.
             List<int> allowedBrands = null;
-            if ((this.ProgrammingPoints != null) && (this.Quote != null) && (this.ApplicationObject != null))
+            if ((this.ProgrammingPoints != null) && (this.m_oQuote != null) && (this.ApplicationObject != null))
             {
-                var customAllowedBrandsParams = new ProgrammingPoints.GetAllowedBrandsForPartConfiguratorParameters(this.ApplicationObject, this.Quote);
+                var customAllowedBrandsParams = new ProgrammingPoints.GetAllowedBrandsForPartConfiguratorParameters(this.ApplicationObject, this.m_oQuote);
 
                 allowedBrands = this.ProgrammingPoints.GetAllowedBrandsForPartConfigurator(customAllowedBrandsParams);
             }
@@ -389,7 +389,7 @@ namespace WeltaRia
                 lom = null;
 
         
-                WeltaRia.BusinessLogic.ConfiguratorEDI cEDI = new BusinessLogic.ConfiguratorEDI(this.oDA, NumericDisplayParameters.DisplayMeasurementType);
+                WeltaRia.ConfiguratorEDI cEDI = new WeltaRia.ConfiguratorEDI(this.oDA, NumericDisplayParameters.DisplayMeasurementType);
                 // NewWindowGroup returning false is the success case here. The line is only built
                 // when it reports no problem. Otherwise ErrorMessage carries the reason and lom
                 // stays null.
@@ -566,7 +566,7 @@ namespace WeltaRia
                             try
                             {
                                 String sWindowGroupXML = this.oDA.GetQuickCodeXML(oQuickCode);
-                                oWindowGroup.LoadSerialization(sWindowGroupXML, CustomProcess: false, Temporary: true);
+                                oWindowGroup.LoadSerialization(sWindowGroupXML, false);
 
                                 // Set multiSelect false so that Paradigm Plus DEC will not be invoked with the multiselect window set,
                                 // otherweise, it will cause an exception in CalculateMultiSelectChangesOnDimensions
@@ -684,7 +684,7 @@ namespace WeltaRia
                 var addFormBusinessLogic = new BusinessLogic.AddFormBusinessLogic(m_dctDataAccess, m_ConfigAppObject, false);
                 AssessmentWindowSet = addFormBusinessLogic.RetrieveChosenWindowsetObject(theInfo.WSID, daToUse.CurrentBrandID, AssessmentWindowGroup, false,false);
                 bool locked = false;
-                addFormBusinessLogic.RunLogicForWindowSetAdd(ref locked, ref AssessmentWindowGroup, AssessmentWindowSet, BusinessLogic.EUnitType.AssessmentItem, null, Guid.Empty);
+                addFormBusinessLogic.RunLogicForWindowSetAdd(out locked, ref AssessmentWindowGroup, AssessmentWindowSet, BusinessLogic.EUnitType.AssessmentItem, null, Guid.Empty);
                 addFormBusinessLogic.PerformMullValidation(AssessmentWindowGroup, AssessmentWindowSet);
         
 

@@ -192,7 +192,7 @@ namespace WeltaRia
                                                                                                                 NumericDisplayParameters.DisplayMeasurementType, NumericDisplayParameters.FractionTolerance,
                                                                                                                 KeepOverRidePricing, KeepOverriddenCustomerPricing, GetConfiguratorVersion(), m_bIsDealerQuoteLine,
                                                                                                                 m_iNextMinorLineNumber, m_NoClientStockUnits,
-                                                                                                                hideQuickCode: false, hideModifications: false, bReadOnly,
+                                                                                                                false, false, bReadOnly,
                                                                                                                 this.ApplicationObject, this.ProgrammingPoints, PreferenceGroupsConfiguration,
                                                                                                                 PreferenceGroupsConfigurationXML, m_oAppConfigCP,
                                                                                                                 null,
@@ -221,7 +221,7 @@ namespace WeltaRia
                         // recorder object exists.
                         if(m_ConfigAppObject != null && m_ConfigAppObject.RecordPerformanceData && ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject != null)
                         {
-                            ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(oStartDT, DateTime.Now, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.configsetup, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.standard, Windowset.GetIdentifierForWindowSetList(oAssessmentWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), oAssessmentWG.DataAccess.CurrentBrandID);
+                            ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(oStartDT, DateTime.Now, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.configsetup, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.Standard, Windowset.GetIdentifierForWindowSetList(oAssessmentWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), oAssessmentWG.DataAccess.CurrentBrandID);
                         }
 
                         return newDialog;
@@ -267,11 +267,11 @@ namespace WeltaRia
             oWG.MullingWorkflow = MullingWorkflows.StainedGlassText;
 
             var oWS = (AWindowset)oDA.GetWindowSet(oWG.ParadigmPlusAppConfig.RunStainedGlassOnlyUnit, false);
-            foreach (ZALDETIA.CommonLibrary.Question oQuestion in oWS.LayoutQuestions)
+            foreach (Question oQuestion in oWS.LayoutQuestions)
             {
                 if (oQuestion.LayoutQuestionType == LayoutQuestionTypes.Number)
                 {
-                    foreach (ZALDETIA.CommonLibrary.Answer oAnswer in oQuestion.Answers)
+                    foreach (Answer oAnswer in oQuestion.Answers)
                     {
                         // Selects the answer equal to 1 for each numeric layout question, so the
                         // unit is laid out as a single window before the windows are filled.
@@ -429,7 +429,7 @@ namespace WeltaRia
                         }
                     }
 
-                    WeltaRia.BusinessLogic.BusinessLogicDEC.BetweenInitialProductSelectionAndDEC(oWG, null, ref DummyList, bSpecialOrderUnit, ref iGrillePrefsUsed, ref iWindowSetPrefsUsed, NomenclatureRoles.Unknown, null, null);
+                    WeltaRia.BusinessLogic.BusinessLogicDEC.BetweenInitialProductSelectionAndDEC(oWG, null, out DummyList, bSpecialOrderUnit, ref iGrillePrefsUsed, ref iWindowSetPrefsUsed, NomenclatureRoles.Unknown, null, null);
 
                     bool bWindowGroupIsEmpty = (WindowGroup.IsWindowGroupEmpty(oWG));
                     // An empty group under the custom-process setting skips the DEC dialog and is
@@ -531,7 +531,7 @@ namespace WeltaRia
 			// would then be meaningless.
 			if (!bCustomProcessIfEmptyAndPromptSkipped && m_ConfigAppObject != null && m_ConfigAppObject.RecordPerformanceData && ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject != null)
 			{
-				ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(decStart, decEnd, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.dec, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.standard, Windowset.GetIdentifierForWindowSetList(oWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), oWG.DataAccess.CurrentBrandID);
+				ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(decStart, decEnd, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.dec, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.Standard, Windowset.GetIdentifierForWindowSetList(oWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), oWG.DataAccess.CurrentBrandID);
 			}
 
 
@@ -627,9 +627,9 @@ namespace WeltaRia
                                 oCloneLIM = ConvertWGToLIMForNewLine(oCloneLIM, wgTemp, ZALDETIA.CommonLibrary.ConfigurationStatus.Complete, true, true);
                                 if (m_ConfigAppObject != null && m_ConfigAppObject.RecordPerformanceData && ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject != null)
                                 {
-                                    ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(decStart, decEnd, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.dec, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.standard, Windowset.GetIdentifierForWindowSetList(wgTemp.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), wgTemp.DataAccess.CurrentBrandID);
+                                    ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(decStart, decEnd, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.dec, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.Standard, Windowset.GetIdentifierForWindowSetList(wgTemp.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), wgTemp.DataAccess.CurrentBrandID);
 
-                                    ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(decStart, decEnd, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.confignew, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.standard, Windowset.GetIdentifierForWindowSetList(wgTemp.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), wgTemp.DataAccess.CurrentBrandID);
+                                    ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(decStart, decEnd, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.confignew, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.Standard, Windowset.GetIdentifierForWindowSetList(wgTemp.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), wgTemp.DataAccess.CurrentBrandID);
                                 }
                                 break;
                         }
@@ -758,7 +758,7 @@ namespace WeltaRia
 				// present when the line is rebuilt.
 				wgTemp.DrawMe(); //Must call this to set the logical connectors for 
 				//menulitem vsa wrapping for these new grille lines.
-				lom = ConvertWGToLIMForExistingLine(lom, wgTemp, false, true, false, true, false, false, orderingQuoteOpenSave: true);
+				lom = ConvertWGToLIMForExistingLine(lom, wgTemp, false, true, false, true, false, false);
 			}
 			catch
 			{

@@ -10,6 +10,7 @@ using System.Reflection;
 using System.Drawing;
 using System.Diagnostics;
 
+using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.ConfiguratorAndEditor;
 using ZALDETIA.CommonLibrary.PKConformanceRules;
 using ZALDETIA.CommonLibrary.UI;
@@ -308,7 +309,7 @@ namespace WeltaRia
                     // Mull window groups are turned off while unanswered questions are answered
                     // and then turned back on.
                     oWG.CalcMullWindowGroups(false);
-                    BusinessLogicQandA.AnswerUnansweredQuestions(oWG, NumericDisplayParameters, m_dctDataAccess, ConfigAppObject, AnsweredBy.Dealer); 
+                    BusinessLogicQandA.AnswerUnansweredQuestions(oWG, NumericDisplayParameters, m_dctDataAccess, ConfigAppObject, AnsweredBy.Dealer, null); 
                     oWG.CalcMullWindowGroups(true);
 
                  }
@@ -333,7 +334,7 @@ namespace WeltaRia
 
                 // Brand transformation needs the schema to include AddBrandTransformation. Lines
                 // with an assessment but no configuration never transform.
-                if (oDA.CurrentSchemaVersion >= CodeSchemaVersions.AddBrandTransformation
+                if (oDA.CurrentSchemaVersion >= DBSchemaVersions.PKTransformations
                     && !blnLineHasAssessmentWithoutConfiguration)
                 {
                     var lTransformationPKInfo = oDA.GetTransformationPKInfo();
@@ -523,7 +524,7 @@ namespace WeltaRia
                     oWG.CalcMullWindowGroups(false);
                     List<QASnapshot> OutputQASnapshot = BusinessLogicQandA.BuildSnapshots(oWG, null, QuestionIDNoLongerUsed, QuestionIDInUseDueToPartID,
                         NumericDisplayParameters, HardCodedAnswerIDInUse, AnswerIDStillHardCoded, MasterQuestionIDInUseButNotVisible,
-                        QuestionIDOnlyOnInv, AnswerIDOnlyOnInv, MasterToInvAnsIDWhereDiffers, AnswerIDInUseInventory, true, true);
+                        QuestionIDOnlyOnInv, MasterToInvAnsIDWhereDiffers, AnswerIDInUseInventory, true, true, false, false, false, false);
                     updatePKParams.OutputQASnapshotSerialized = OutputQASnapshot.SerializeObject();
 
                     // Differences are calculated only when the caller supplies an earlier
@@ -775,7 +776,7 @@ namespace WeltaRia
             oWG.FirstBrandID = oWS.BrandID; //Not set by RetrieveChosenWindowsetObject; without it there is no DrawContext when drawing later.
             Windowgroup = oWG;
             bool blnSetDefaults = false;//we don't want to show designer default in parts catalog
-            oBL.RunLogicForWindowSetAdd(ref blnSetDefaults, ref oWG, oWS, EUnitType.Structural, null, Guid.Empty,null);//adding fillers no reason to have a user defined screen
+            oBL.RunLogicForWindowSetAdd(out blnSetDefaults, ref oWG, oWS, EUnitType.Structural, null, Guid.Empty,null);//adding fillers no reason to have a user defined screen
             oBL.PerformMullValidation(oWG, oWS);
 
             //generate grilles

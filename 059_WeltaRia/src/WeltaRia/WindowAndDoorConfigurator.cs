@@ -290,7 +290,7 @@ namespace WeltaRia
                     oLi.Description = curMWG.CommonDLL.ShortDescription;
                 }
 
-                oLi.Limitations = ZALDETIA.CommonLibrary.Quotation.Limitations.GetSerialization(curMWG.CalcAllLimitations(true));
+                oLi.Limitations = Limitations.GetSerialization(curMWG.CalcAllLimitations(true));
                 oLi.LeadTime = curMWG.LeadTime;
                 oLi.PurchasingLeadTime = curMWG.PurchasingLeadTime;
                 oLi.Quantity = 1;

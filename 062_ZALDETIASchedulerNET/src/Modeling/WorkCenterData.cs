@@ -228,8 +228,8 @@ namespace ZALDETIA.SchedulerNET.Modeling
 			set{oShiftInstanceData = value;}
 		}
 		
-		private int iScheduleID;
-		public int ScheduleID
+		private string iScheduleID;
+		public string ScheduleID
 		{
 			get{return iScheduleID;}
 			set{iScheduleID = value;}
@@ -261,15 +261,15 @@ namespace ZALDETIA.SchedulerNET.Modeling
 			return sName;
 		}
 
-		private int iShiftID;
-		public int ShiftID
+		private string iShiftID;
+		public string ShiftID
 		{
 			get{return iShiftID;}
 			set{iShiftID = value;}
 		}
 
-		private int iShiftInstanceID;
-		public int ShiftInstanceID
+		private string iShiftInstanceID;
+		public string ShiftInstanceID
 		{
 			get{return iShiftInstanceID;}
 			set{iShiftInstanceID = value;}
@@ -296,8 +296,8 @@ namespace ZALDETIA.SchedulerNET.Modeling
 		{
 		}
 
-		private int iID;
-		public int ID
+		private string iID;
+		public string ID
 		{
 			get{return iID;}
 			set{iID = value;}

@@ -12,7 +12,21 @@ namespace WeltaRia.DEC
         Accept,
         AcceptNew,
         AcceptCopy,
-        SwitchConfigurator
+        SwitchConfigurator,
+        // Named by the graphic DEC screen (132's FormMain): its switch to the parts configurator is the switch the
+        // caller handles with QuickCodeForSwitch and TypeForSwitch.
+        CancelWindowSet = Cancel,
+        AcceptOpenNewUnit = AcceptNew,
+        AcceptOpenCopyUnit = AcceptCopy,
+        SwitchProductLineID = SwitchConfigurator,
+        // Named by 059's window and door configurator (appended).
+        Accepted = Accept,
+        Cancelled = Cancel,
+        FormAccepted = 6,
+        MultiLineEdit = 7,
+        MultiLineNew = 8,
+        OK = 9,
+        QuickCodeQuote = 10
     }
 
     public interface IDecInterface

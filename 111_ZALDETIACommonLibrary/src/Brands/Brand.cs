@@ -55,5 +55,28 @@ namespace ZALDETIA.CommonLibrary.Brands
             builder.InitialCatalog = databaseName;
             return builder.ConnectionString;
         }
+
+        // Named by 059's window and door configurator: the main PK brand (ID 0, BrandsHelper.GetDefaultBrand), a brand's
+        // copy for one configurator session with its connections cleared, and a connection to a brand's versioned database.
+        public bool IsMainDB { get { return BrandID == 0; } }
+
+        public Brand Clone()
+        {
+            return (Brand)MemberwiseClone();
+        }
+
+        public void ClearConnectionStrings()
+        {
+            SqlConnectionString = null;
+            LocalDatabaseLocation = null;
+        }
+
+        /// <summary>The versioned database's name is the catalog with the version appended ("DemoPK" at 23 is "DemoPK23").</summary>
+        public static string CreateVersionedParadigmPlusConnectionStringFromUnversionedParadigmPlusConnectionString(string connectionString, int pkVersion)
+        {
+            SqlConnectionStringBuilder builder = new SqlConnectionStringBuilder(connectionString);
+            builder.InitialCatalog = builder.InitialCatalog + pkVersion.ToString();
+            return builder.ConnectionString;
+        }
     }
 }

@@ -5,6 +5,15 @@ namespace ZALDETIA.CommonLibrary.Brands
 {
     public class BrandList : List<Brand>
     {
+        public BrandList()
+        {
+        }
+
+        public BrandList(int capacity)
+            : base(capacity)
+        {
+        }
+
         /// <summary>The brand of that ID, or null.</summary>
         public Brand Find(int brandID)
         {

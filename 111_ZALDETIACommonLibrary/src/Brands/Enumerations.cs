@@ -12,7 +12,12 @@ namespace ZALDETIA.CommonLibrary.Brands
         Deleted = 3,
         InactiveInApplicationActiveInUpgrader = 4,
         // Named by the parts configurator (099): brands of any status.
-        All = Any
+        All = Any,
+        // Named by 059's window and door configurator, which reads every brand of its product database and keeps the active
+        // ones (appended).
+        Intransit = Any,
+        // Named by 073's unit test form, which lists the brands of every status for the PK tools (appended).
+        Admin = Any
     }
 
     /// <summary>
@@ -72,6 +77,9 @@ namespace ZALDETIA.CommonLibrary.Brands
         SqlCEDatabase = SqlLite,
         MSAccessDatabase = Access,
         // Named by the parts configurator (099): the brand database it opens as a .db3 file.
-        ACCDB = SqlLite
+        ACCDB = SqlLite,
+        // Named by 059's window and door configurator (appended).
+        AccessLocalDB = Access,
+        SQLite = SqlLite
     }
 }

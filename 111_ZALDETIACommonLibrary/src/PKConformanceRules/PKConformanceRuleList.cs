@@ -23,6 +23,14 @@ namespace ZALDETIA.CommonLibrary.PKConformanceRules
         }
 
         /// <summary>
+        /// A run over a sun room's walls (059's SunRoomConfigurator): the results name the walls they were found on, by
+        /// the wall's window group ID.
+        /// </summary>
+        public bool RunAgainstWalls { get; set; }
+
+        public System.Collections.Generic.Dictionary<Guid, string> Walls { get; } = new System.Collections.Generic.Dictionary<Guid, string>();
+
+        /// <summary>
         /// True when any rule's last run failed.
         /// </summary>
         public bool HasFailedRule()

@@ -46,5 +46,8 @@ namespace ZALDETIA.CommonLibrary.PKConformanceRules
         Running,
         Passed,
         Failed,
+        // Named by 059's window and door configurator (appended).
+        RunSuccessfulItConforms = Passed,
+        RunSuccessfulItDoesNotConform = Failed
     }
 }

@@ -163,6 +163,9 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
                 InfoLink = 10184,
                 NomenclatureSearch = 10185,
                 PartialProductMatchListResort = 10186,
-                ZeroProductMatchesFound = 10187
+                ZeroProductMatchesFound = 10187,
+                // Named by 132's steps configurator (appended).
+                BuildFromDefaults = 10188,
+                CompleteQuickly = 10189
 	}
 }

@@ -145,6 +145,26 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 		SelectProductSelectionAnswer = 10204,
 		// Named by the configurator's screens (132).
 		DECConfiguratorUsageTime = 10205,
-		SpecLSoftDECConfiguratorUsage = 10206
+		SpecLSoftDECConfiguratorUsage = 10206,
+		// Named by the graphic DEC screen (132's FormMain): from the last product selection answer, or from the launch
+		// in edit mode, to its first showing.
+		DECShowFormTime = FinalProductSelectionAnswerToDEC,
+		DECEditModeShowFormTime = ConfiguratorLaunchEdit,
+		// Named by 059's window and door configurator (appended).
+		CalculatePriceEDI = 10207,
+		ConfiguratorNewQuickProject = 10208,
+		EditWindowGroup = 10209,
+		EditWindowGroup_Conversion = 10210,
+		EditWindowGroup_Datebase = 10211,
+		RetrieveDataFromIWindowDoorViaLineItemMaster = 10212,
+		UpdatePricingLineItem = 10213,
+		confignew = 10214,
+		configsetup = 10215,
+		dec = 10216,
+		// Named by 132's steps configurator (appended).
+		Configurator = 10217,
+		ConfiguratorEditLine = 10218,
+		ProductSelectionWhereCurrentTreeIsNull = 10219,
+		noop = 10220
 	}
 }

@@ -40,5 +40,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		ServiceRepair = 40,
 		// Named by 070 (LineItemInfo).
 		OrderEntry = 41,
+		// Named by 059's window and door configurator (appended).
+		Warranty = 42
 	}
 }

@@ -14,6 +14,14 @@ namespace ZALDETIA.CommonLibrary
         // Named by the configurator's screens (132).
         AccessoriesAccepted = 4,
         // Named by the configurator's screens (132).
-        Completed = CompletedNormally
+        Completed = CompletedNormally,
+        // Named by 059's window and door configurator (appended).
+        Adding = 5,
+        EngineeringRssReviewNotRequired = 6,
+        Full = 7,
+        NoConfiguration = 8,
+        Normal = 9,
+        SelectAll = 10,
+        Locked = 11
     }
 }

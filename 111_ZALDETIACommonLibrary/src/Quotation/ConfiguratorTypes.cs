@@ -228,6 +228,16 @@ namespace ZALDETIA.CommonLibrary
         CombinedConfigurator = 628,
         DECConfigurator = 629,
         Full = 630,
-        Local = 631
+        Local = 631,
+        // Named by the graphic DEC screen (132's FormMain): the parts configurator its Parts button switches to.
+        PartsConfigurator = Part,
+        // Named by 059's window and door configurator (appended).
+        PP = WindowAndDoor,
+        WindowAndDoorConfigurator = WindowAndDoor,
+        WindowDoor = WindowAndDoor,
+        // Named by 189 (the work order manager): internal and requisition lines, and an internal requisition's lines (199's Task).
+        Internal = 632, Requisition = 633, InternalRequisition = Task,
+        // Named by 104 (the shipping screens): the traditional window and door lines, assemblies, kit children, and groups of lines not configured or not found.
+        Traditional = WindowAndDoor, Assembly = 634, ShippingAssembly = 635, KitChild = 636, NotConfigured = 637, IncompleteSearch = 638
     }
 }

@@ -23,6 +23,15 @@ namespace ZALDETIA.CommonLibrary.Quotation
         GuidedProductSelection = 13,
         GuidedProductSelectionForThisUnit = 14,
         Overview = 15,
-        UserMadeUnknown = 16
+        UserMadeUnknown = 16,
+        // Named by 059's window and door configurator (appended).
+        BrowseToFirstPageOnFirstWindowSet = 17,
+        ChangeProductExisting = 18,
+        DefaultFromPreferences = 19,
+        NA = None,
+        // Named by 132's steps configurator (appended).
+        BasicQandA = 20,
+        BasicQandAViaGuidedProductSelection = 21,
+        QuickLayout = 22
     }
 }

@@ -38,6 +38,10 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Denied = 29,
 		// Named by the configurator's screens (132).
 		AlwaysOn = 30,
-		undefined = 31
+		undefined = 31,
+		// Named by 059's window and door configurator (appended).
+		No = None,
+		// Named by 132's steps configurator (appended).
+		SpecialOrderApproved = ApprovedByDesksnap
 	}
 }

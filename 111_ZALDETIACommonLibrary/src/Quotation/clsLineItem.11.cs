@@ -1519,6 +1519,16 @@ namespace ZALDETIA.CommonLibrary.Quotation
         }
 
         /// <summary>
+        /// The extra field slots the window and door configurator fills (059): the last two of the twelve, past the ten
+        /// that the quote's own fields map to.
+        /// </summary>
+        public enum ExtraFieldNames
+        {
+            GlassCount = 10,
+            WindowCount = 11
+        }
+
+        /// <summary>
         /// Gets the extra fields of ITEM
         /// </summary>
         [DealerXMLExport(true, true, true, "Extra Fields")]

@@ -21,7 +21,18 @@ namespace ZALDETIA.CommonLibrary.Scheduling
         Scheduled = NotStarted,
         InProduction = WIP,
         Started = WIP,
-        Manufactured = Complete
+        Manufactured = Complete,
+        // Named by 251 (the modeling capacity queries): assemblies in process.
+        PROCESSING = WIP,
+        // Named by 135 (the start date change): a filter, the assemblies not yet complete (not started or in process).
+        Active = 6,
+        // Named by 135 (the schedule tabs): the pending, WIP and batch tabs' statuses; the All tab's list keeps its
+        // preferences as Shipped.
+        Pending = NotStarted,
+        ePending = NotStarted,
+        InProcess = WIP,
+        Batch = Batched,
+        Shipped = All
     }
 
     #region Backorders
@@ -192,13 +203,30 @@ namespace ZALDETIA.CommonLibrary.Scheduling
         // Named by 109 (TrackingShared's sales order display).
         PARTIALLY_SCHEDULED = 13,
         // Named by 009 (WeltaRia.ClientApplication).
-        Cancelled = Canceled
+        Cancelled = Canceled,
+        // Named by 189 (the work order manager): a remade order scanned complete again.
+        Repaired = 14,
+        // Named by 104 (the shipping screens): an order built with no sales order left, a started and a paused one, a
+        // closed one, the wait for parts and a finished order.
+        OrphanFactoryBuild = 15,
+        Paused = 16,
+        CLOSED = 17,
+        Started = WOStart,
+        WaitingPart = WaitingForParts,
+        Finished = Manufactured
     }
     public enum SchedulerChangeStartDateOption
     {
         CurrentSchedule,
         CurrentScheduleAndChildSchedules,
-        AllAssembliesInWorkOrder
+        AllAssembliesInWorkOrder,
+        // Named by 135: the start date change's options (1 to 3 in the scheduler's setting).
+        WorkOrderView = CurrentSchedule,
+        ActiveApMsAndDescendants = CurrentScheduleAndChildSchedules,
+        ActiveApMsInWorkOrder = AllAssembliesInWorkOrder,
+        // Named by 135's main control: the child assemblies moved by the days changed, the work orders' assemblies.
+        Independent = CurrentScheduleAndChildSchedules,
+        WorkOrder = AllAssembliesInWorkOrder
     }
 		/// <summary>
 		/// Declaration order sets the implicit numbers, so append new members rather than
@@ -221,7 +249,10 @@ namespace ZALDETIA.CommonLibrary.Scheduling
     {
         None,
         Allow,
-        Required
+        Required,
+        // Named by 189 (the work order manager): asked for, and required once given.
+        Optional = Allow,
+        OptionallyRequired = 3
     }
     /// <summary>
     /// Each ascending key sits on an even number with its descending twin one higher, so the low

@@ -27,4 +27,15 @@ namespace ZALDETIA.CommonLibrary.Scheduling
             return DisplayText;
         }
     }
+
+    /// <summary>The statuses a search control offers, in the order shown.</summary>
+    public class StatusSearchList : List<StatusSearch>
+    {
+    }
+
+    /// <summary>Which statuses a search control starts on.</summary>
+    public enum SchedulingStatusTypes
+    {
+        All = 0
+    }
 }

@@ -66,6 +66,96 @@ namespace ZALDETIA.CommonLibrary.Scheduling
         public bool IsLoaded { get; set; }
         // Named by 135 (the completion date change): when the order was completed; MinValue while it is not.
         public DateTime CompletedDate { get; set; }
+        // Named by 189 (the work order manager) and 104 (the shipping screens): the line item the order is made for, its
+        // quantity, a split record's place among the line's unit records, the load date, the dates as shown, a return.
+        public Guid LineItemID { get; set; }
+        public double Quantity { get; set; }
+        public double WorkOrderIndex { get; set; }
+        public DateTime LoadDate { get; set; }
+        public string WOLoadDate { get; set; }
+        public string WOCompletedDate { get; set; }
+        public bool IsReturn { get; set; }
+        /// <summary>The order's assembly sequences (AssemblySequence), read when its split into assemblies is chosen (104).</summary>
+        public ArrayList Assemblies { get; set; }
+        // Shown by 104's shipment forms: the customer's purchase order, the ship-to address's first line and city, the
+        // second shipping method's name.
+        public string PONumber { get; set; }
+        public string ShipAddress1 { get; set; }
+        public string ShippingCity { get; set; }
+        public string ShippingMethod2 { get; set; }
+        // Read by 104's shipment's work order groups (AddEditShipmentControl): the order's client and quote, windows,
+        // weight without packaging and its packaging, the branch it stands at, printed flags, split assemblies.
+        public Guid ClientID { get; set; }
+        public Guid QuoteID { get; set; }
+        public int WindowCount { get; set; }
+        public double Weight { get; set; }
+        public string PackagingID { get; set; }
+        public string PackagingName { get; set; } = string.Empty;
+        public double PackagingWeight { get; set; }
+        public string Location { get; set; } = string.Empty;
+        public int WOManifestPrinted { get; set; }
+        public int WOPackingSlipPrinted { get; set; }
+        public bool HasSplitAssembly { get; set; }
+        // Read by 104's shipping list (BaseShippingControl): back ordered, rush, invoiced, the client's bill name, the
+        // order's windows in all, its own ship zone, the tax exemptions of the dealer and the customer, whether it has a BOM.
+        public bool BackOrdered { get; set; }
+        public bool RushOrder { get; set; }
+        public bool Invoiced { get; set; }
+        public string ClientBillName { get; set; } = string.Empty;
+        public int TotalWindowCount { get; set; }
+        public string WOShippingZone { get; set; } = string.Empty;
+        public bool IsDealerTaxExempt { get; set; }
+        public bool IsCustomerTaxExempt { get; set; }
+        public bool HaveBOM { get; set; }
+        // Written on 104's packing slips (Paperwork): the order's group and shipment, what it shipped, its addresses,
+        // purchase orders, prices and the quote's header and line item data, as the shipping queries read them.
+        public Guid WorkOrderGroupID { get; set; }
+        public int ShipmentNumber { get; set; }
+        public double QuantityShipped { get; set; }
+        public double WorkOrderLoadedQty { get; set; }
+        public string ContainerCode { get; set; } = string.Empty;
+        public string Comment { get; set; } = string.Empty;
+        public string QuoteHeader { get; set; } = string.Empty;
+        public DateTime OrderDate { get; set; }
+        public string JobName { get; set; }
+        public string Room { get; set; }
+        public string Description { get; set; }
+        public string Warehouse { get; set; }
+        public string TrackingNumber { get; set; }
+        public string WOShippingMethod { get; set; }
+        public string ShippingMethod { get; set; }
+        public string ClientIntegrationID { get; set; }
+        public string ContactInformation { get; set; } = string.Empty;
+        public string ExtraDataXML { get; set; } = string.Empty;
+        public bool LineItemImage { get; set; }
+        public bool LineItemMasterImage { get; set; }
+        public decimal CustomerPrice { get; set; }
+        public decimal CustomerExtendedPrice { get; set; }
+        public decimal TotalDealerExtended { get; set; }
+        public string PONumbers { get; set; }
+        public string POVendor { get; set; }
+        public string POExpectedDate { get; set; }
+        public string LastReceivedDate { get; set; }
+        public string ActualReceivedDate { get; set; }
+        public string BillAddress1 { get; set; }
+        public string BillAddress2 { get; set; }
+        public string BillAddress3 { get; set; }
+        public string BillCity { get; set; }
+        public string BillZip { get; set; }
+        public string BillPhone { get; set; }
+        public string BillFax { get; set; }
+        public string ShipAddress2 { get; set; }
+        public string ShipAddress3 { get; set; }
+        public string ShipCity { get; set; }
+        public string ShipZip { get; set; }
+        public string ShipPhone { get; set; }
+        public string ShipFax { get; set; }
+        public string ShippingAddress1 { get; set; }
+        public string ShippingAddress2 { get; set; }
+        public string ShippingAddress3 { get; set; }
+        public string ShippingZip { get; set; }
+        public string ShippingPhone { get; set; }
+        public string ShippingFax { get; set; }
         [Serialization(false)]
         public BOMItemList BOM { get; set; }
         [Serialization(false)]
@@ -202,6 +292,12 @@ namespace ZALDETIA.CommonLibrary.Scheduling
         public class clsSortByPKVersionDesc : clsSortByPKVersion { public clsSortByPKVersionDesc() { Descending = true; } }
         public class clsSortByDropNumber : clsSortBase { protected override object Key(WorkOrder o) { return o.DropNumber; } }
         public class clsSortByDropNumberDesc : clsSortByDropNumber { public clsSortByDropNumberDesc() { Descending = true; } }
+        // The ascending sorts 104's packing slips order a list by (WorkOrderList.AddSortColumn).
+        public static readonly IComparer SortByDropNumber = new clsSortByDropNumber();
+        public static readonly IComparer SortByQuoteNumber = new clsSortByQuoteNumber();
+        public static readonly IComparer SortByLineNumber = new clsSortByLineNumber();
+        public static readonly IComparer SortByWorkOrderNumber = new clsSortByWorkOrderNumber();
+        public static readonly IComparer SortByShippingIntegrationID = new clsSortByShippingIntegrationID();
 
         #endregion Sorts
     }

@@ -29,7 +29,11 @@ namespace ZALDETIA.CommonLibrary.StockUnits
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         Manual = 17, ProductModelOption,
         // Named by the parts configurator (099): a part line's hash code, from its unit configuration.
-        ProductKnowledge = 19
+        ProductKnowledge = 19,
+        // Named by 059's window and door configurator (appended).
+        ExcludeClientPrefixesNames = 20,
+        IncludeClientPrefixesNames = 21,
+        PKSetsOnly = 22
     }
 
     public enum StockUnitPriceModActions

@@ -409,7 +409,16 @@ namespace WeltaRia
         UnitIsCompleteCheck = 85,
         // Named by the room editor (193): the soft level, and a limitation the user overrode (both mark the wall).
         SoftStop = SoftWarning,
-        Override = 86
+        Override = 86,
+        // Named by 059's window and door configurator (appended).
+        HardLimitation = HardLimit,
+        JustInformation = Information,
+        // Named by 132's steps configurator (appended).
+        Info = Information,
+        HighestNotificationLevel = 87,
+        LevelUnconfigurable = 88,
+        LevelUnconfigurableMulling = 89,
+        LimitAccepted = 90
     }
 
     public enum LimitationSources
@@ -427,7 +436,12 @@ namespace WeltaRia
         Questions = 7,
         Uncorrectable = 8,
         // Named by the room editor (193): a wall's dimension.
-        WallDimension = Dimension
+        WallDimension = Dimension,
+        // Named by the graphic DEC screen (132's FormMain).
+        WindowQuestion = Question,
+        WindowDimension = Dimension,
+        // Named by 132's steps configurator (appended).
+        Tooling = 9
     }
 
     /// <summary>
@@ -502,7 +516,15 @@ namespace WeltaRia
         WindowGroup = 79,
         WindowGroupQuestion = 80,
         WindowSetLimitation = 81,
-        WorkAreaLimitation = 82
+        WorkAreaLimitation = 82,
+        // Named by the graphic DEC screen (132's FormMain): a window question's limitation, a mull's (it refers to the mull),
+        // and an obsolete product's.
+        Question = LimitationQuestion,
+        AsymmetricalMull = Mull,
+        ObsoleteProduct = 83,
+        // Named by 132's steps configurator (appended).
+        Limitation = GeneralMessage,
+        DECUnitCompleteNotification = 84
     }
 
     /// <summary>

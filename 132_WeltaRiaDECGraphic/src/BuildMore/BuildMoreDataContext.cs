@@ -70,7 +70,7 @@ namespace WeltaRia.DECGraphic.BuildMore
             bool includeBorder = true;
             int borderWidth = 1;
 
-            int maxImageSize = GeneralSettingDataAccess.GetInt("CartLineItemGridViewMaxImageSize");
+            int.TryParse(appObject.DataAccess.GetGlobalSetting("CartLineItemGridViewMaxImageSize"), out int maxImageSize);
             // Only exactly zero falls back to the default. A negative stored value is passed on
             // unchanged.
             if (maxImageSize == 0)
@@ -78,7 +78,7 @@ namespace WeltaRia.DECGraphic.BuildMore
                 maxImageSize = 400;  // not set in db; default hardcoded image size
             }
             // Load the pre-rendered the image.
-            LineItemImage = ZALDETIA.CommonLibrary.UI.ImageHelpers.CreateImage(lineItemMaster, maxImageSize, includeSubitems, includeBorder, borderWidth, System.Drawing.Color.Transparent, useSpecialOrderImageImport, winEmbeddsImagePath, appObject.AppConfig.UseWireFrameForCartLineImages, out isWinEmbeddsImage);
+            LineItemImage = ZALDETIA.CommonLibrary.UI.ImageHelpers.CreateImage(lineItemMaster, maxImageSize, includeSubitems, includeBorder, borderWidth, System.Drawing.Color.Transparent, useSpecialOrderImageImport, winEmbeddsImagePath, appObject.AppConfig.UseWireFrameForCartLineImages, out isWinEmbeddsImage, useSpecialOrderImageImport);
         }
 
         private string _description;
@@ -383,6 +383,25 @@ namespace WeltaRia.DECGraphic.BuildMore
 
             // DialogResult becomes true even when an error message was shown.
             this.DialogResult = true;
+        }
+
+        /// <summary>
+        /// Runs on the pool thread that Accept starts: the session creates the lines that the rows'
+        /// quantities ask for, on the box's UI thread, and its error message is kept; the box is
+        /// closed in any case.
+        /// </summary>
+        private void SaveNewLines(object state)
+        {
+            ZALDETIAThreadBox4 box = (ZALDETIAThreadBox4)state;
+            List<BuildMoreLine> lines = GetBuildMoreLines(this.Rows);
+            try
+            {
+                RunDelegateOnThreadedUI(box, new Action(() => this.SaveErrorMessage = _configSession.CreateLinesForBuildMore(lines)), null);
+            }
+            finally
+            {
+                RunDelegateOnThreadedUI(box, new ZALDETIAThreadBox4.NoParameterDelegate(box.TerminateByDelegateOnly), null);
+            }
         }
 
         private static List<BuildMoreLine> GetBuildMoreLines(IEnumerable<BuildMoreRow> rows)

@@ -13,6 +13,7 @@ using WeltaRia.BusinessLogic;
 using WeltaRia.Data;
 using WeltaRia.DECGraphic.DecGraphicResources;
 using WeltaRia.DECGraphic.Steps.Pricing;
+using ParadigmPlus = WeltaRia;
 
 namespace WeltaRia.DECGraphic.Steps
 {
@@ -123,7 +124,7 @@ namespace WeltaRia.DECGraphic.Steps
         /// pricing. The wait cursor is restored and action buttons are refreshed even when an error
         /// returns early.
         /// </summary>
-        private void UpdateTheWorld(bool ResetGrilleTruncation, bool AutoAdvance, bool FirstTimeForConfiguration, bool clearAnswerPricingCache, string TargetDimension, LimitationList nomenclatureMessages, List<WeltaRia.BusinessLogic.SelectableUnitInformation> beforeUnitInfo)
+        private void UpdateTheWorld(bool ResetGrilleTruncation, bool AutoAdvance, bool FirstTimeForConfiguration, bool clearAnswerPricingCache, string TargetDimension = null, LimitationList nomenclatureMessages = null, List<WeltaRia.BusinessLogic.SelectableUnitInformation> beforeUnitInfo = null)
         {
             Cursor tempCursor = System.Windows.Input.Mouse.OverrideCursor;
             System.Windows.Input.Mouse.OverrideCursor = Cursors.Wait;
@@ -221,7 +222,7 @@ namespace WeltaRia.DECGraphic.Steps
 
                 SelectableUnits = BusinessLogicQandA.GetSelectableUnits(this.WindowGroup, null, true);
 
-                BusinessLogicQandA.DetermineVisualIndicators(ref _mullVisualIndicators, ref _windowVisualIndicators, ref _windowsetVisualIndicators, SelectableUnits);
+                BusinessLogicQandA.DetermineVisualIndicators(out _mullVisualIndicators, out _windowVisualIndicators, out _windowsetVisualIndicators, SelectableUnits);
 
                 BusinessLogicDEC.CalculateLimitationLocation(AllMessages, this.WindowGroup, false, ref _mullVisualIndicators, ref _windowVisualIndicators, ref _windowsetVisualIndicators);
 
@@ -377,7 +378,7 @@ namespace WeltaRia.DECGraphic.Steps
                 {
                     e.Result = BusinessLogicDEC.CalculateCustomerPrice(this._configInfo,
                                                             worker,
-                                                            out _customerPriceWorkerQuote,
+                                                            ref _customerPriceWorkerQuote,
                                                             args.DataAccess,
                                                             args.WindowGroupSnapShot);
                 }

@@ -1,4 +1,5 @@
 using ZALDETIA.CommonLibrary;
+using ZALDETIA.CommonLibrary.Quotation;
 using WeltaRia.BusinessLogic;
 using WeltaRia.UI;
 using Steps = WeltaRia.DECGraphic.Steps;
@@ -52,7 +53,7 @@ namespace WeltaRia.DECGraphic.Steps
         }
 
 
-        private void RefreshAllQuestions(bool skipConflictNotifications)
+        private void RefreshAllQuestions(bool skipConflictNotifications = false)
         {
             if (TentativeInitialConfigurationMethod != InitialConfigurationMethods.None)
             {
@@ -235,8 +236,8 @@ namespace WeltaRia.DECGraphic.Steps
                     WindowGroup,
                     !DisplayingQandAForCommonOverAllUnits(),
                     SelectedWindowIDs,
-                    ref _selectedWindowset,
-                    ref _selectedWindowsetIndex);
+                    out _selectedWindowset,
+                    out _selectedWindowsetIndex);
 
                 // Both are cleared on each pass. _productSelectionSection is set again only when
                 // the drawing resolves to a compatible windowset.
@@ -291,21 +292,22 @@ namespace WeltaRia.DECGraphic.Steps
                     numericDisplayParameters: NumericDisplayParameters,
                     windowSetDimensionCache: WindowSetDimensionCache,
                     forceDiffersBreakoutsForQuestions: ForceDiffersBreakoutsForQuestions,
-                    selectableWindowQuestionInformationCache: _windowVisualIndicators,
-                    selectableSideBySideQuestionInformationCache: _mullVisualIndicators,
+                    windowVisualIndicators: _windowVisualIndicators,
+                    mullVisualIndicators: _mullVisualIndicators,
                     selectedVerticalMulls: selectedVerticalMullSums,
                     selectedHorizontalMulls: selectedHorizontalMullSums,
                     horizontalMullExtensibleQuestionsCache: HorizontalMullExtensibleQuestionsCache,
                     verticalMullExtensibleQuestionsCache: VerticalMullExtensibleQuestionsCache,
-                    currentSubconfiguratorWrappedIndex: ((Context == ConfigurationSessionContexts.Subconfigurator) ? SubconfiguratorContextInformation.WrappingIndex : -1),
-                    wrappedQuestionCache: WrappingQuestionCache,
-                    wrappedCategoryCache: WrappingCategoryCache,
+                    wrappingIndex: ((Context == ConfigurationSessionContexts.Subconfigurator) ? SubconfiguratorContextInformation.WrappingIndex : -1),
+                    wrappingQuestionCache: WrappingQuestionCache,
+                    wrappingCategoryCache: WrappingCategoryCache,
                     user: _configInfo.User,
                     onceSpecialOrderApproved: OnceSpecialOrderApproved,
-                    isSubconfigurator: false,
-                    includeLookupQuestionDisplayValues: false,
-                    includeValidAnswerIDsForPopulatedQuestions: true,
-                    includeDrawingReferencesForPopulatedQuestions: true)
+                    useIDNotRandom: false,
+                    forceDiffersOnAllQuestions: false,
+                    includeSubunitNameInQuestionName: false,
+                    appendWindowsetNameToDimension: false,
+                    prependMullOrientationToMullQuestion: false)
                 {
                     AssessmentWindowGroup = _assessmentWindowGroup,
                     ForceCommonQuestions = ForceCommonQuestions
@@ -458,7 +460,7 @@ namespace WeltaRia.DECGraphic.Steps
                         WindowGroup,
                         null,
                         string.Empty,
-                        ref currentQAForWindowGroupClone);
+                        ref currentQAForWindowGroupClone, false, null, false);
                 }
 
                 StepSetInformation stepsForSnapshots = _stepsForEndUserDisplay;
@@ -470,17 +472,17 @@ namespace WeltaRia.DECGraphic.Steps
                     stepsForSnapshots = StepHelper.GetActiveStepsFromQandA(
                         questionSectionInformationPreMull,
                         _possibleStepSet,
-                        true);
+                        true, null);
                 }
                 List<QASnapshot> newQAForCurrentWindowGroup = BusinessLogicQandA.BuildSnapshotsForSteps(
                     stepsForSnapshots,
                     WindowGroup,
                     currentQAForWindowGroupClone,
-                    NumericDisplayParameters);
+                    NumericDisplayParameters, false);
                 //Generate and display any additional notification messages if OldQASnapshots already exists - this will exist any time all questions are generated after the first pass.
                 if ((OldQASnapshots != null && !skipConflictNotifications))
                 {
-                    LimitationList conflictList = BusinessLogicQandA.GetQADifferenceMessages(WindowGroup, OldQASnapshots, newQAForCurrentWindowGroup);
+                    LimitationList conflictList = BusinessLogicQandA.GetQADifferenceMessages(WindowGroup, OldQASnapshots, newQAForCurrentWindowGroup, false);
                     ConflictNotificationMessages.InsertRange(0, conflictList);
                     AllMessages.InsertRange(0, conflictList);
                 }
@@ -490,7 +492,7 @@ namespace WeltaRia.DECGraphic.Steps
 
             ConfigurationSessionHelper.BuildQuestionLimitationList(
                 QuestionLimitationList,
-                ref _questionThatTriggeredConflictNotifications,
+                out _questionThatTriggeredConflictNotifications,
                 _questionBeingAnswered,
                 WindowGroup,
                 _questionSectionInformationListForEndUserDisplay,
@@ -601,7 +603,7 @@ namespace WeltaRia.DECGraphic.Steps
 
             if (AllMessages != null)
             {
-                foreach (var message in AllMessages)
+                foreach (Limitations message in AllMessages)
                 {
 
                     if (message.IsHardStop)
@@ -751,7 +753,7 @@ namespace WeltaRia.DECGraphic.Steps
                                 _questionSectionInformationListForEndUserDisplay,
                                 ParentWindow);
                             Control.AnswerListLostFocus += AnswerList_AnswerListLostFocus;
-                            Control.SelectAnswer += new Steps.Questions.SelectAnswerEventHandler(AnswerList_SelectAnswer);
+                            Control.SelectAnswer += new SelectAnswerEventHandler(AnswerList_SelectAnswer);
                             Control.QuoteCloned += new QuoteClonedEventHandler(AnswerList_QuoteCloned);
                             wrapper.AddDiffersMultiChoiceControl(Control, changedUnitsForQuestions);
                             // Initialize is called after the handlers are attached and the control
@@ -854,7 +856,7 @@ namespace WeltaRia.DECGraphic.Steps
             _stepsForEndUserDisplay = StepHelper.GetActiveStepsFromQandA(
                 _questionSectionInformationListForEndUserDisplay,
                 _possibleStepSet,
-                true
+                true, null
                 );
             // Clears the selectable units, so the drawing offers no unit picking while product
             // selection is shown.

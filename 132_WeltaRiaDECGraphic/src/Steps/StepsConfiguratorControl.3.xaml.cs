@@ -8,6 +8,10 @@ using System.Windows.Input;
 using ZALDETIA;
 using DorroTo;
 using ZALDETIA.CommonLibrary;
+using ZALDETIA.CommonLibrary.PerformanceData;
+using ZALDETIA.CommonLibrary.Quotation;
+using PerformanceData = ZALDETIA.CommonLibrary.PerformanceData;
+using RenderControl = DorroTo.RenderControl;
 using WeltaRia;
 using WeltaRia.BusinessLogic;
 using WeltaRia.Data;
@@ -172,7 +176,7 @@ namespace WeltaRia.DECGraphic.Steps
 
             int productSelectionSectionQuestionIndex = _productSelectionSection.SubQuestions.IndexOf(question);
             //if no subconfigurator, and the current product select step is not modifying, then the initial configuration method is PS
-            if (!IsSubconfigurator && question.QuestionClass != DataAccess.QuestionClass.ModifyingProductSelect)
+            if (!IsSubconfigurator && question.QuestionClass != QuestionClass.ModifyingProductSelect)
             {
                 TentativeInitialConfigurationMethod = InitialConfigurationMethods.GuidedProductSelection;
             }
@@ -316,7 +320,7 @@ namespace WeltaRia.DECGraphic.Steps
                             fromTakeoffAfterProductSelectionParameters.WindowGroup = tempWindowGroup;
                             fromTakeoffAfterProductSelectionParameters.TakeoffData = _configInfo.TouchQuoteParameters.TakeOffData;
                             fromTakeoffAfterProductSelectionParameters.WindowSetIndex = 0;
-                            _configInfo.MainDataAccess.GetLibrary().FromTakeoffAfterProductSelection(fromTakeoffAfterProductSelectionParameters);
+                            ((MIREVELLibrary)_configInfo.MainDataAccess.GetLibrary()).FromTakeoffAfterProductSelection(fromTakeoffAfterProductSelectionParameters);
                             _configInfo.TouchQuoteParameters.TakeOffData = null;
                         }
 
@@ -519,7 +523,7 @@ namespace WeltaRia.DECGraphic.Steps
                                     ProductSelectionWindowset, otherMull, stackingRulesParams, true, AnsweredBy.User);
                                 break;
                             case StackingTypes.Custom:
-                                if (!ConfigurationHelper.DoCustom(_configInfo, AddFormBusinessLogic, stackingRulesParams, NumericDisplayParameters))
+                                if (!ConfigurationHelper.DoCustom(_configInfo, AddFormBusinessLogic, stackingRulesParams, NumericDisplayParameters, false))
                                 {
                                     changeUnitWorkflowApplied = false;
                                 }
@@ -636,7 +640,7 @@ namespace WeltaRia.DECGraphic.Steps
                             }
                         }
                     }
-                    BusinessLogicDEC.BetweenInitialProductSelectionAndDEC(this.WindowGroup, windowGroupToDeleteNullFieldsFrom, ref failureLimitations, _configInfo.SpecialOrderUnitByDefault, ref _windowPreferencesUsed, ref _grillePreferencesUsed, nomenclatureRole, globalChanges, null, applyingFavorite);
+                    BusinessLogicDEC.BetweenInitialProductSelectionAndDEC(this.WindowGroup, windowGroupToDeleteNullFieldsFrom, out failureLimitations, _configInfo.SpecialOrderUnitByDefault, ref _windowPreferencesUsed, ref _grillePreferencesUsed, nomenclatureRole, globalChanges, null, applyingFavorite);
                 }
                 catch (Exception exception)
                 {
@@ -784,7 +788,7 @@ namespace WeltaRia.DECGraphic.Steps
 
                 if (clickedWindow == null)
                 {
-                    clickedMull = this.WindowGroup.FindMullByID(LatestSelection, ref tempWindowset);
+                    clickedMull = this.WindowGroup.FindMullByID(LatestSelection, out tempWindowset);
                 }
 
                 if (clickedWindow != null || clickedMull != null)

@@ -16,8 +16,8 @@ namespace WeltaRia.DECGraphic.Steps
     using DorroTo.RenderControl;
     using Data;
     using BusinessLogic;
-    using Question.Warning;
     using Questions;
+    using global::WeltaRia.UI;
 
     public partial class StepsConfiguratorControl : UserControl, IDisposable
     {
@@ -101,7 +101,7 @@ namespace WeltaRia.DECGraphic.Steps
                                                                                             _configInfo.Quote,
                                                                                             _configInfo.CenterpointApplicationObject,
                                                                                             true,
-                                                                                            allowedMullingActions))
+                                                                                            allowedMullingActions, null))
                         {
                             formChooseMullingOptions.SetStyles(this.Resources.MergedDictionaries);
                             formChooseMullingOptions.CanMullUnitCheckEvent += this.CanMullThisUnit;
@@ -135,7 +135,7 @@ namespace WeltaRia.DECGraphic.Steps
                                             // copy parameters are built, so the mull copies the
                                             // synced settings and not the freshly retrieved
                                             // defaults.
-                                            SyncWindowSetObjects.SyncWindowSetData(this.WindowGroup, chosenAdd, ref wsetClone, false, this.WindowGroup.ParadigmPlusAppConfig.CustomDimensionNameWidth, this.WindowGroup.ParadigmPlusAppConfig.CustomDimensionNameWidth, true, true, SynchronizationContext.Copy);
+                                            SyncWindowSetObjects.SyncWindowSetData(this.WindowGroup, chosenAdd, ref wsetClone, false, this.WindowGroup.ParadigmPlusAppConfig.CustomDimensionNameWidth, this.WindowGroup.ParadigmPlusAppConfig.CustomDimensionNameWidth, true, true, global::WeltaRia.SynchronizationContext.Copy);
                                             MullCopyWindowsetParameters parms = new MullCopyWindowsetParameters(
                                                                                         this.WindowGroup,
                                                                                         formChooseMullingOptions.SelectedSites,
@@ -622,7 +622,7 @@ namespace WeltaRia.DECGraphic.Steps
             ZALDETIA.CommonLibrary.Quotation.SpecialOrderStatus newSpecialOrderStatus = default(ZALDETIA.CommonLibrary.Quotation.SpecialOrderStatus);
             // A message returned here is shown in the top info text, and the new line is loaded
             // anyway.
-            var limNumberValidationErrorMessage = ConfigurationSessionHelper.SetNextLIM(threadResults.NextLIM, true, ref wasBooked, ref newSpecialOrderStatus, (null != this.SubconfiguratorContextInformation), this.m_strTopInfo);
+            var limNumberValidationErrorMessage = ConfigurationSessionHelper.SetNextLIM(threadResults.NextLIM, true, out wasBooked, out newSpecialOrderStatus, (null != this.SubconfiguratorContextInformation), this.m_strTopInfo);
             if (!string.IsNullOrWhiteSpace(limNumberValidationErrorMessage))
             {
                 tbTopInfo.Text = limNumberValidationErrorMessage;
@@ -747,13 +747,13 @@ namespace WeltaRia.DECGraphic.Steps
             // The clone takes a new base number, its copy-specific fields are reset, and any
             // overridden dealer and customer pricing is removed, so the new line starts from the
             // product price.
-            threadResults.NextLIM = currentLIM.SmartClone(_configInfo.GetBaseNumberForNewLine());
+            threadResults.NextLIM = currentLIM.SmartClone(ConfigurationSessionHelper.GetBaseNumberForNewLine(_configInfo));
             threadResults.NextLIM.ResetFieldsForCopy(true, false, false, true, true);
             threadResults.NextLIM.RemoveOverriddenDealerPricing();
             threadResults.NextLIM.RemoveOverriddenCustomerPricing();
 
             string exceptionMessage = null;
-            threadResults.NextWindowGroup = _configInfo.ConvertExistingLIMToWG(threadResults.NextLIM, true, out exceptionMessage);  // can't do currentLIM because we've already modified currentLIM to be the state it should have after finishing, but before copy
+            threadResults.NextWindowGroup = ConfigurationSessionHelper.ConvertExistingLIMToWG(_configInfo, threadResults.NextLIM, true, out exceptionMessage);  // can't do currentLIM because we've already modified currentLIM to be the state it should have after finishing, but before copy
 
             // A conversion error is rethrown so it reaches the dialog's Error property, and the UI
             // thread then cancels the configurator.

@@ -325,7 +325,7 @@ namespace WeltaRia.DECGraphic.Steps
             // it is rebuilt against the new filtering.
             if (!allLinesChanged)
                 return;
-            this.FullProductTree = (List<PartGroups>)null;
+            this.FullProductTree = null;
         }
         private void DisplayWarrantyInfo(clsLineItemMaster lim)
         {
@@ -373,7 +373,7 @@ namespace WeltaRia.DECGraphic.Steps
                 throw new InvalidOperationException();
 
             // Debug mode skips the custom-mulled-unit permission check.
-            if (!BusinessLogicDEC.CanCreateCustomMulledUnit(((IDataAccess)this._configInfo.MainDataAccess), this._configInfo.User, this._configInfo.Debug) && !this._configInfo.Debug && this.WindowGroup.HasCustomMullUnits())
+            if (!BusinessLogicDEC.CanCreateCustomMulledUnit(((IAppDataAccess)this._configInfo.MainDataAccess), this._configInfo.User, this._configInfo.Debug) && !this._configInfo.Debug && this.WindowGroup.HasCustomMullUnits())
             {
                 System.Windows.MessageBox.Show(Strings.ConfigurationHasCustomMulledUnitsMessage, Strings.ConfigurationHasCustomMulledUnitsCaption);
                 return false;
@@ -407,7 +407,7 @@ namespace WeltaRia.DECGraphic.Steps
             {
                 // The limitation locations fill the visual indicator fields, which the drawing
                 // uses to highlight the offending mulls, windows and windowsets.
-                BusinessLogicDEC.CalculateLimitationLocation(limitations, this.WindowGroup, false, out this._mullVisualIndicators, out this._windowVisualIndicators, out this._windowsetVisualIndicators);
+                BusinessLogicDEC.CalculateLimitationLocation(limitations, this.WindowGroup, false, ref this._mullVisualIndicators, ref this._windowVisualIndicators, ref this._windowsetVisualIndicators);
                 // Special order is offered on the limitations form only when it is enabled, not
                 // hidden there, and either not disabled on orders or the quote has no order date
                 // yet.
@@ -564,7 +564,7 @@ namespace WeltaRia.DECGraphic.Steps
             string bom;
             try
             {
-                bom = DEC.BusinessLogicDEC.GetBOM(WindowGroup);
+                bom = this.BusinessLogicDEC.GetBOM(WindowGroup);
             }
             finally
             {

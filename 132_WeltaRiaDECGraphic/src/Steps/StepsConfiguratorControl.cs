@@ -8,6 +8,7 @@ using System.Windows;
 using System.ComponentModel;
 using System.Collections;
 using WeltaRia.BusinessLogic;
+using ZALDETIA.CommonLibrary;
 
 namespace WeltaRia.DECGraphic.Steps
 {
@@ -19,7 +20,7 @@ namespace WeltaRia.DECGraphic.Steps
         /// <summary>
         /// Creates a Q&A wrapper and adds it to the question panel
         /// </summary>
-        private void AddQuestionControlToWrapper(StepsQuestionDisplayType displayType, QuestionInformation question, Steps.Questions.StepsQuestionWrapper questionWrapper, List<Guid> unitIDsToDisplay)
+        private void AddQuestionControlToWrapper(StepsQuestionDisplayType displayType, QuestionInformation question, Steps.Questions.StepsQuestionWrapper questionWrapper, List<Guid> unitIDsToDisplay = null)
         {
             bool displayQAndAForSelectedUnits = DisplayingQandAForSelectedUnits();
 

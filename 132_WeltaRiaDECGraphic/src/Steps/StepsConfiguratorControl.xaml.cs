@@ -125,10 +125,10 @@ namespace WeltaRia.DECGraphic.Steps
                 butFinish.IsEnabled = false;
             }
 
-            // readOnly is passed as false and the real read-only flag goes separately as
+            // IsClearingAnswers is passed as false and the real read-only flag goes separately as
             // _configInfo.ReadOnly, so the helper receives both values.
             ConfigurationHelper.SetupClearAnswersButton(new ClearAnswersButtonSetupParams(
-                readOnly: false, IsSubconfigurator, showSpecialOrderControls: true,
+                IsClearingAnswers: false, IsSubconfigurator, isInitializingConfiguration: true,
                 Context, _configInfo.ReadOnly, _configInfo.UsingProductList), buttonClearAnswers);
             // This assumes WindowGroup and its DataAccess are non-null, although the pricing block
             // below checks WindowGroup for null.
@@ -204,14 +204,14 @@ namespace WeltaRia.DECGraphic.Steps
                 || (Context == ConfigurationSessionContexts.Edit && answersWereTransferred == false))
             {
                 CompletedInitialConfigurationMethod = NextLIM.InitialConfigurationMethod;
-                SetInDECMode(false, initialEntry: true);
+                SetInDECMode(false, firstTimeForConfiguration: true, isFinishAndCopy: false, applyingFavorite: false);
             }
             else if (bHasBookedPrice)
             {
                 // A booked price also enters DEC mode directly, but with the configuration method
                 // reset to 0 rather than the line's value.
                 CompletedInitialConfigurationMethod = 0;
-                SetInDECMode(false, initialEntry: true);
+                SetInDECMode(false, firstTimeForConfiguration: true, isFinishAndCopy: false, applyingFavorite: false);
             }
             else
             {
@@ -385,12 +385,12 @@ namespace WeltaRia.DECGraphic.Steps
         private Dictionary<int, Guid> HorizontalMullExtensibleQuestionsCache { get; set; }
         private Dictionary<int, Guid> VerticalMullExtensibleQuestionsCache { get; set; }
 
-        private ZALDETIA.CommonLibrary.InitialConfigurationMethods CompletedInitialConfigurationMethod { get; set; }
+        private ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods CompletedInitialConfigurationMethod { get; set; }
 
         private bool ChangeWorkflowIsForClearAnswers { get; set; }
         private ProductTreeInfo CurrentProductTree { get; set; }
 
-        public ZALDETIA.CommonLibrary.InitialConfigurationMethods TentativeInitialConfigurationMethod { get; set; }
+        public ZALDETIA.CommonLibrary.Quotation.InitialConfigurationMethods TentativeInitialConfigurationMethod { get; set; }
 
         #endregion
 
@@ -525,7 +525,7 @@ namespace WeltaRia.DECGraphic.Steps
                 ParentWindow.Title = _configInfo.FormTitle + " - " + m_strTopInfo;
             }
 
-            ApplyStyles(applySizing: true);
+            ApplyStyles(FromConstructor: true);
             this.AddFormBusinessLogic = new AddFormBusinessLogic(_configInfo.AllDataAccess, _configInfo.ConfiguratorAppObject, true);
             this.ItemBusinessLogic = new ItemBusinessLogic(_configInfo.AllDataAccess, _configInfo.ConfiguratorAppConfig, _configInfo.CenterpointApplicationObject);
             this.BusinessLogicLayoutQuestions = new BusinessLogicLayoutQuestions(_configInfo.ConfiguratorAppObject, true);

@@ -31,7 +31,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Forms
             System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(RuleDetailsForm));
             this.btnSave = new System.Windows.Forms.Button();
             this.btnCancel = new System.Windows.Forms.Button();
-            this.oRuleDetailsControl = new WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.RuleDetailsControl();
+            this.oRuleDetailsControl = new WeltaRiaEditor.RuleBuilder.UI.RuleDetailsControl();
             this.btnCustomFunctions = new System.Windows.Forms.Button();
             this.SuspendLayout();
             // 
@@ -106,7 +106,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.Forms
 
         #endregion
 
-        private WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.RuleDetailsControl oRuleDetailsControl;
+        private WeltaRiaEditor.RuleBuilder.UI.RuleDetailsControl oRuleDetailsControl;
         private System.Windows.Forms.Button btnSave;
         private System.Windows.Forms.Button btnCancel;
         private System.Windows.Forms.Button btnCustomFunctions;

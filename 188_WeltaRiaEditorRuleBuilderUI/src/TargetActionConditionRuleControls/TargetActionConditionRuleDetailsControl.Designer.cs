@@ -239,7 +239,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
             // 
             // oStandardConditionControl
             // 
-            this.oStandardConditionControl.CustomFunctionType = WeltaRiaEditor.PKScriptGenerator.CustomFunctionTypes.NotSpecified;
+            this.oStandardConditionControl.CustomFunctionType = WeltaRiaEditor.PKScriptGenerator.CustomFunctionTypes.NotSet;
             this.oStandardConditionControl.Dock = System.Windows.Forms.DockStyle.Fill;
             this.oStandardConditionControl.Location = new System.Drawing.Point(3, 16);
             this.oStandardConditionControl.Name = "oStandardConditionControl";

@@ -89,7 +89,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                 if (m_oSourceRule != value)
                 {
                     //Remove old event handler.
-                    if (m_oSourceRule != null && m_oSourceRule.RuleType == PKRules.SimpleRuleTypes.SetParameterValueDrawing)
+                    if (m_oSourceRule != null && m_oSourceRule.RuleType == PKRules.SimpleRuleTypes.SetDrawingParameterValue)
                     {
                         ((PKRules.SetParameterValueDrawingRule)m_oSourceRule).ParameterChanged -= new EventHandler(TargetActionConditionRuleDetailsControl_ParameterChanged);
                     }
@@ -98,7 +98,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                     m_oSourceRule = value;
 
                     //Add new event handler.
-                    if (m_oSourceRule != null && m_oSourceRule.RuleType == PKRules.SimpleRuleTypes.SetParameterValueDrawing)
+                    if (m_oSourceRule != null && m_oSourceRule.RuleType == PKRules.SimpleRuleTypes.SetDrawingParameterValue)
                     {
                         ((PKRules.SetParameterValueDrawingRule)m_oSourceRule).ParameterChanged += new EventHandler(TargetActionConditionRuleDetailsControl_ParameterChanged);
                     }
@@ -227,7 +227,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                 case PKRules.SimpleRuleTypes.BOMASIFunction:
                     oBOMValueActionControl.ReloadCustomFunctions();
                     break;
-                case PKRules.SimpleRuleTypes.PricingModifier:
+                case PKRules.SimpleRuleTypes.Pricing:
                     oPricingValueActionControl.ReloadCustomFunctions();
                     break;
             }
@@ -294,21 +294,21 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                 case PKRules.SimpleRuleTypes.ChangeTip:
                     oControls.Add(this.oGrilleTargetControl);
                     break;
-                case PKRules.SimpleRuleTypes.Transform:
+                case PKRules.SimpleRuleTypes.WindowTransform:
                     oControls.Add(oTransformActionControl);
                     break;
                 case PKRules.SimpleRuleTypes.SwitchDrawingParametric:
                     oControls.Add(oSwitchDrawingParametricControl);
                     break;
-                case PKRules.SimpleRuleTypes.SetParameterValueDrawing:
+                case PKRules.SimpleRuleTypes.SetDrawingParameterValue:
                     oControls.Add(oDrawingParamterTargetControl);
                     oControls.Add(oDrawingParameterValueActionControl);
                     break;
-                case PKRules.SimpleRuleTypes.PricingModifier:
+                case PKRules.SimpleRuleTypes.Pricing:
                     oControls.Add(oPricingModifierTargetControl);
                     oControls.Add(oPricingValueActionControl);
                     break;
-                case PKRules.SimpleRuleTypes.PriceBook:
+                case PKRules.SimpleRuleTypes.SwitchPriceBook:
                     oControls.Add(oSwitchPriceBookControl);
                     break;
                 case PKRules.SimpleRuleTypes.BOMExcludeAssembly:
@@ -433,21 +433,21 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                 case PKRules.SimpleRuleTypes.ChangeTip:
                     oControls.Add(oGrilleTargetControl);
                     break;
-                case PKRules.SimpleRuleTypes.Transform:
+                case PKRules.SimpleRuleTypes.WindowTransform:
                     oControls.Add(oTransformActionControl);
                     break;
                 case PKRules.SimpleRuleTypes.SwitchDrawingParametric:
                     oControls.Add(oSwitchDrawingParametricControl);
                     break;
-                case PKRules.SimpleRuleTypes.SetParameterValueDrawing:
+                case PKRules.SimpleRuleTypes.SetDrawingParameterValue:
                     oControls.Add(oDrawingParamterTargetControl);
                     oControls.Add(oDrawingParameterValueActionControl);
                     break;
-                case PKRules.SimpleRuleTypes.PricingModifier:
+                case PKRules.SimpleRuleTypes.Pricing:
                     oControls.Add(oPricingModifierTargetControl);
                     oControls.Add(oPricingValueActionControl);
                     break;
-                case PKRules.SimpleRuleTypes.PriceBook:
+                case PKRules.SimpleRuleTypes.SwitchPriceBook:
                     oControls.Add(oSwitchPriceBookControl);
                     break;
                 case PKRules.SimpleRuleTypes.BOMExcludeAssembly:
@@ -592,21 +592,21 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                 case PKRules.SimpleRuleTypes.ChangeTip:
                     oControls.Add(oGrilleTargetControl);
                     break;
-                case PKRules.SimpleRuleTypes.Transform:
+                case PKRules.SimpleRuleTypes.WindowTransform:
                     oControls.Add(oTransformActionControl);
                     break;
                 case PKRules.SimpleRuleTypes.SwitchDrawingParametric:
                     oControls.Add(oSwitchDrawingParametricControl);
                     break;
-                case PKRules.SimpleRuleTypes.SetParameterValueDrawing:
+                case PKRules.SimpleRuleTypes.SetDrawingParameterValue:
                     oControls.Add(oDrawingParamterTargetControl);
                     oControls.Add(oDrawingParameterValueActionControl);
                     break;
-                case PKRules.SimpleRuleTypes.PricingModifier:
+                case PKRules.SimpleRuleTypes.Pricing:
                     oControls.Add(oPricingModifierTargetControl);
                     oControls.Add(oPricingValueActionControl);
                     break;
-                case PKRules.SimpleRuleTypes.PriceBook:
+                case PKRules.SimpleRuleTypes.SwitchPriceBook:
                     oControls.Add(oSwitchPriceBookControl);
                     break;
                 case PKRules.SimpleRuleTypes.BOMExcludeAssembly:
@@ -759,7 +759,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                 #region PricingRule Setup
                 switch (SourceRule.RuleType)
                 {
-                    case PKRules.SimpleRuleTypes.PriceBook:
+                    case PKRules.SimpleRuleTypes.SwitchPriceBook:
                         ShowTargetOptions = false;
                         break;
                     default:
@@ -903,7 +903,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                         oQnATargetControl.RefreshAvailableQuestions(true);
                         break;
 
-                    case PKRules.SimpleRuleTypes.Transform:
+                    case PKRules.SimpleRuleTypes.WindowTransform:
 
                         ShowTargetOptions = false;
                         break;
@@ -958,7 +958,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                         ShowTargetOptions = false;
                         break;
 
-                    case PKRules.SimpleRuleTypes.SetParameterValueDrawing:
+                    case PKRules.SimpleRuleTypes.SetDrawingParameterValue:
 
                         this.oDrawingParamterTargetControl.Visible = true;
 
@@ -1028,7 +1028,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                     oBOMValueActionControl.ReloadCustomFunctions();
                     break;
 
-                case PKRules.SimpleRuleTypes.PricingModifier:
+                case PKRules.SimpleRuleTypes.Pricing:
                     // The pricing value panel is initialised with the rule's price book before it
                     // is shown and before its modifier, variable and lookup lists are filled from
                     // that same book.
@@ -1051,7 +1051,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                     }
 
                     break;
-                case PKRules.SimpleRuleTypes.PriceBook:
+                case PKRules.SimpleRuleTypes.SwitchPriceBook:
                     oSwitchPriceBookControl.Visible = true;
                     oSwitchPriceBookControl.AvailablePriceBookIDs.Clear();
                     foreach (KeyValuePair<string, int> oPair in PKCore.CoreRoutines.GetPricingBooks())
@@ -1075,16 +1075,16 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                     // than a single panel.
                     ShowActionOptions = false;
                     break;
-                case PKRules.SimpleRuleTypes.Transform:
+                case PKRules.SimpleRuleTypes.WindowTransform:
 
                     oTransformActionControl.Visible = true;
                     oTransformActionControl.AvailableProductTypes.Clear();
-                    foreach (KeyValuePair<string, ParadigmPlus.ProductTypes> oPair in PKCore.CoreRoutines.GetProductTypes(true))
+                    foreach (KeyValuePair<string, WeltaRia.ProductTypes> oPair in PKCore.CoreRoutines.GetProductTypes(true))
                     {
                         oTransformActionControl.AvailableProductTypes.Add(oPair);
                     }
                     oTransformActionControl.AvailableShapes.Clear();
-                    foreach (KeyValuePair<string, ParadigmPlus.WindowTypes> oPair in PKCore.CoreRoutines.GetShapes(true))
+                    foreach (KeyValuePair<string, WeltaRia.WindowTypes> oPair in PKCore.CoreRoutines.GetShapes(true))
                     {
                         oTransformActionControl.AvailableShapes.Add(oPair);
                     }
@@ -1098,7 +1098,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                     }
                     break;
 
-                case PKRules.SimpleRuleTypes.SetParameterValueDrawing:
+                case PKRules.SimpleRuleTypes.SetDrawingParameterValue:
 
                     oDrawingParameterValueActionControl.Visible = true;
                     oDrawingParameterValueActionControl.SourceParameter = ((PKRules.SetParameterValueDrawingRule)SourceRule).Parameter;
@@ -1136,9 +1136,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls
                     case PKRules.SimpleRuleTypes.ChangeTip:
                         oStandardConditionControl.CustomFunctionType = WeltaRiaEditor.PKScriptGenerator.CustomFunctionTypes.Window;
                         break;
-                    case PKRules.SimpleRuleTypes.Transform:
+                    case PKRules.SimpleRuleTypes.WindowTransform:
                     default:
-                        oStandardConditionControl.CustomFunctionType = WeltaRiaEditor.PKScriptGenerator.CustomFunctionTypes.NotSpecified;
+                        oStandardConditionControl.CustomFunctionType = WeltaRiaEditor.PKScriptGenerator.CustomFunctionTypes.NotSet;
                         break;
                 }
             }

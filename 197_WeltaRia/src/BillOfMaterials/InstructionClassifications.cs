@@ -19,7 +19,10 @@ namespace WeltaRia.BillOfMaterials
         /// <summary>
         /// Applies to parts only
         /// </summary>
-        Part
+        Part,
+        // Named by 059's window and door configurator (appended).
+        Instruction = 3,
+        Subcomponent = 4
     }
     #endregion
 }

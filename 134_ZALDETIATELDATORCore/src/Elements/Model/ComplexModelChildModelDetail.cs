@@ -405,6 +405,12 @@ namespace ZALDETIA.TELDATORCore.Elements.Model
 			this.oModel = 
 				SourceChildModelDetail.oModel;
 
+			this.iModelBackendID = 
+				SourceChildModelDetail.iModelBackendID;
+
+			this.sModelID = 
+				SourceChildModelDetail.sModelID;
+
 			this.sChildID = 
 				SourceChildModelDetail.sChildID;
 
@@ -445,6 +451,12 @@ namespace ZALDETIA.TELDATORCore.Elements.Model
 				this.oModel = 
 					(Model.AModel) SourceChildModelDetail.oModel.DeepClone();
 			}
+
+			this.iModelBackendID = 
+				SourceChildModelDetail.iModelBackendID;
+
+			this.sModelID = 
+				SourceChildModelDetail.sModelID;
 
 			this.sChildID = 
 				SourceChildModelDetail.sChildID;

@@ -419,62 +419,62 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             // visibility. An action not listed here leaves the previous selection in place.
             switch (SourceRule.Action)
             {
-                case SRActions.PricingSetValue:
+                case SRActions.Set:
                     {
                         cbModificationType.SelectedItem = "Set the value to...";
                         break;
                     }
-                case SRActions.PricingIncreaseValue:
+                case SRActions.PlusEquals:
                     {
                         cbModificationType.SelectedItem = "Increase the value by...";
                         break;
                     }
-                case SRActions.PricingDecreaseValue:
+                case SRActions.MinusEquals:
                     {
                         cbModificationType.SelectedItem = "Decrease the value by...";
                         break;
                     }
-                case SRActions.PricingMultiplyValue:
+                case SRActions.TimesEquals:
                     {
                         cbModificationType.SelectedItem = "Multiply the value by...";
                         break;
                     }
-                case SRActions.PricingDivideValue:
+                case SRActions.DivideEquals:
                     {
                         cbModificationType.SelectedItem = "Divide the value by...";
                         break;
                     }
-                case SRActions.PricingSetQuantity:
+                case SRActions.SetQuantity:
                     {
                         cbModificationType.SelectedItem = "Set the quantity to...";
                         break;
                     }
-                case SRActions.PricingIncreaseQuantity:
+                case SRActions.PlusQuantity:
                     {
                         cbModificationType.SelectedItem = "Increase the quantity by...";
                         break;
                     }
-                case SRActions.PricingDecreaseQuantity:
+                case SRActions.MinusQuantity:
                     {
                         cbModificationType.SelectedItem = "Decrease the quantity by...";
                         break;
                     }
-                case SRActions.PricingMultiplyQuantity:
+                case SRActions.TimesQuantity:
                     {
                         cbModificationType.SelectedItem = "Multiply the quantity by...";
                         break;
                     }
-                case SRActions.PricingDivideQuantity:
+                case SRActions.DivideQuantity:
                     {
                         cbModificationType.SelectedItem = "Divide the quantity by...";
                         break;
                     }
-                case SRActions.PricingSetItemNumber:
+                case SRActions.SetItemNumber:
                     {
                         cbModificationType.SelectedItem = "Set the item number to...";
                         break;
                     }
-                case SRActions.PricingCustomAction:
+                case SRActions.RunCustAction:
                     {
                         cbModificationType.SelectedItem = "Run custom action...";
                         // The list values are ID strings, so the int ID is converted to text to
@@ -492,7 +492,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                 Rule.ValuePriceModID > 0 ||
                 Rule.ValuePricingLookupID > 0 ||
                 Rule.ValuePricingVariableID > 0 ||
-                Rule.ValueStandardPricingVariable != PricingStandardVariables.None ||
+                Rule.ValueStandardPricingVariable != PricingStandardVariables.NotSet ||
                 (Rule.CustomValueFunction != null && Rule.CustomValueFunction.ID >= 0)
             )
             {
@@ -509,7 +509,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                     // the enum, so the item is found by comparing each item's EnumValue.
                     this.SetPropertyComboboxValue(Rule.ValuePriceModProperty);
                 }
-                else if (Rule.ValueStandardPricingVariable != PricingStandardVariables.None)
+                else if (Rule.ValueStandardPricingVariable != PricingStandardVariables.NotSet)
                 {
                     this.cbxValueType.SelectedValue = PricingValueLookupTypes.PricingVariable;
                     this.cbxPricingVariable.SelectedValue = Rule.ValueStandardPricingVariable;
@@ -584,67 +584,67 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             {
                 case "Set the value to...":
                 {
-                    SourceRule.Action = SRActions.PricingSetValue;
-                    Rule.TargetPriceModProperty = PriceModProperties.Price;
+                    SourceRule.Action = SRActions.Set;
+                    Rule.TargetPriceModProperty = PriceModProperties.Value;
                     break;
                 }
                 case "Increase the value by...":
                 {
-                    SourceRule.Action = SRActions.PricingIncreaseValue;
-                    Rule.TargetPriceModProperty = PriceModProperties.Price;
+                    SourceRule.Action = SRActions.PlusEquals;
+                    Rule.TargetPriceModProperty = PriceModProperties.Value;
                     break;
                 }
                 case "Decrease the value by...":
                 {
-                    SourceRule.Action = SRActions.PricingDecreaseValue;
-                    Rule.TargetPriceModProperty = PriceModProperties.Price;
+                    SourceRule.Action = SRActions.MinusEquals;
+                    Rule.TargetPriceModProperty = PriceModProperties.Value;
                     break;
                 }
                 case "Multiply the value by...":
                 {
-                    SourceRule.Action = SRActions.PricingMultiplyValue;
-                    Rule.TargetPriceModProperty = PriceModProperties.Price;
+                    SourceRule.Action = SRActions.TimesEquals;
+                    Rule.TargetPriceModProperty = PriceModProperties.Value;
                     break;
                 }
                 case "Divide the value by...":
                 {
-                    SourceRule.Action = SRActions.PricingDivideValue;
-                    Rule.TargetPriceModProperty = PriceModProperties.Price;
+                    SourceRule.Action = SRActions.DivideEquals;
+                    Rule.TargetPriceModProperty = PriceModProperties.Value;
                     break;
                 }
                 case "Set the quantity to...":
                 {
-                    SourceRule.Action = SRActions.PricingSetQuantity;
+                    SourceRule.Action = SRActions.SetQuantity;
                     Rule.TargetPriceModProperty = PriceModProperties.Quantity;
                     break;
                 }
                 case "Increase the quantity by...":
                 {
-                    SourceRule.Action = SRActions.PricingIncreaseQuantity;
+                    SourceRule.Action = SRActions.PlusQuantity;
                     Rule.TargetPriceModProperty = PriceModProperties.Quantity;
                     break;
                 }
                 case "Decrease the quantity by...":
                 {
-                    SourceRule.Action = SRActions.PricingDecreaseQuantity;
+                    SourceRule.Action = SRActions.MinusQuantity;
                     Rule.TargetPriceModProperty = PriceModProperties.Quantity;
                     break;
                 }
                 case "Multiply the quantity by...":
                 {
-                    SourceRule.Action = SRActions.PricingMultiplyQuantity;
+                    SourceRule.Action = SRActions.TimesQuantity;
                     Rule.TargetPriceModProperty = PriceModProperties.Quantity;
                     break;
                 }
                 case "Divide the quantity by...":
                 {
-                    SourceRule.Action = SRActions.PricingDivideQuantity;
+                    SourceRule.Action = SRActions.DivideQuantity;
                     Rule.TargetPriceModProperty = PriceModProperties.Quantity;
                     break;
                 }
                 case "Set the item number to...":
                 {
-                    SourceRule.Action = SRActions.PricingSetItemNumber;
+                    SourceRule.Action = SRActions.SetItemNumber;
                     Rule.TargetPriceModProperty = PriceModProperties.ItemNumber;
                     break;
                 }
@@ -653,7 +653,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                     // The custom action's name comes from the pair's Key, and its ID is parsed
                     // from the string Value.
                     KeyValuePair<string, string> CustAct = (KeyValuePair<string, string>)this.cboCustActions.SelectedItem;
-                    SourceRule.Action = SRActions.PricingCustomAction;
+                    SourceRule.Action = SRActions.RunCustAction;
                     SourceRule.CustomActionFunctionID = int.Parse(cboCustActions.SelectedValue.ToString());
                     SourceRule.CustomActionFunction = new CustomFunction(SourceRule.CustomActionFunctionID,
                         CustAct.Key, CustomFunctionTypes.CustomAction);
@@ -670,7 +670,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
             Rule.ValuePricingLookupID = -1;
             Rule.ValuePricingVariable = null;
             Rule.ValuePricingVariableID = -1;
-            Rule.ValueStandardPricingVariable = PricingStandardVariables.None;
+            Rule.ValueStandardPricingVariable = PricingStandardVariables.NotSet;
             Rule.CustomValueFunction = null;
             Rule.Adder = 0;
 
@@ -813,7 +813,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                             // target it names Quantity and Price, and otherwise ItemNumber, so the
                             // list depends on the target that was picked.
                             ValidPriceModProperties.Add( ((PriceModProperties)PriceModProperties.Quantity).ToString() );
-                            ValidPriceModProperties.Add(((PriceModProperties)PriceModProperties.Price).ToString());
+                            ValidPriceModProperties.Add(((PriceModProperties)PriceModProperties.Value).ToString());
 
                             //can't multiple item number "packed" value so hide these options
                             this.panel10.Visible = false;

@@ -219,8 +219,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                 case SRActions.Show:
                 case SRActions.Disable:
                 case SRActions.Enable:
-                case SRActions.ShowEnabled:
-                case SRActions.ShowDisabled:
+                case SRActions.ShowAndEnable:
+                case SRActions.ShowAndDisable:
                     // Checking the radio button fires OnFilterTypeChanged, which shows the
                     // standard panel before the checkboxes are set.
                     radStandardFilterFunctions.Checked = true;
@@ -231,8 +231,8 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                     switch (SourceRule.Action)
                     {
                         case SRActions.Show:
-                        case SRActions.ShowEnabled:
-                        case SRActions.ShowDisabled:
+                        case SRActions.ShowAndEnable:
+                        case SRActions.ShowAndDisable:
                             chkShow.Checked = true;
                             break;
                         case SRActions.Hide:
@@ -243,11 +243,11 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                     switch (SourceRule.Action)
                     {
                         case SRActions.Enable:
-                        case SRActions.ShowEnabled:
+                        case SRActions.ShowAndEnable:
                             chkEnable.Checked = true;
                             break;
                         case SRActions.Disable:
-                        case SRActions.ShowDisabled:
+                        case SRActions.ShowAndDisable:
                             chkDisable.Checked = true;
                             break;
                     }
@@ -289,11 +289,11 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Action
                         {
                             if (chkEnable.Checked)
                             {
-                                SourceRule.Action = SRActions.ShowEnabled;
+                                SourceRule.Action = SRActions.ShowAndEnable;
                             }
                             else if (chkDisable.Checked)
                             {
-                                SourceRule.Action = SRActions.ShowDisabled;
+                                SourceRule.Action = SRActions.ShowAndDisable;
                             }
                             else
                             {

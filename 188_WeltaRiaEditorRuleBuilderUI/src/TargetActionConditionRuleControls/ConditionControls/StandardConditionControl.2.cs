@@ -8,12 +8,7 @@ using System.Collections.Generic;
 using System.ComponentModel.Design;
 
 using TenTec.Windows.iGridLib;
-using CommonLibrary.Utilities;
 
-using ControlLibrary.AdvTreeViewLib;
-using ControlLibrary.MessageLib;
-using ControlLibrary.SQLEditor;
-using zaldetia.RuleBuilder3DUI;
 
 using WeltaRia;
 using WeltaRiaEditor;
@@ -105,7 +100,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                 row.Cells["Relationship"].DropDownControl.SelectedItem = row.Cells["Relationship"].DropDownControl.GetItemByText(oRelationshipConditionTypeItem.Text);
                 if (row.Cells["Relationship"].DropDownControl.SelectedItem == null)
                 {
-                    oRelationshipConditionTypeItem = new iGDropDownListItem(ConditionTypes.EqualTo, "=");
+                    oRelationshipConditionTypeItem = new iGDropDownListItem(ConditionTypes.Equal, "=");
                     row.Cells["Relationship"].DropDownControl.SelectedItem = row.Cells["Relationship"].DropDownControl.GetItemByText(oRelationshipConditionTypeItem.Text);
                 }
                 row.Cells["Relationship"].Value = oRelationshipConditionTypeItem.Value.ToString();
@@ -254,7 +249,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                 }
                 // Template condition rows never take a visibility value, so that cell is disabled
                 // whenever the visibility column is in use.
-                if (m_bSetVisibilityColumnData) this.DisableCell(row.Cells[COLKEY_VISIBILITY]);
+                if (m_bSetVisibilityColumnData) DisableCell(row.Cells[COLKEY_VISIBILITY]);
             }
         }
 
@@ -318,7 +313,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             row.Cells["Relationship"].DropDownControl.SelectedItem = row.Cells["Relationship"].DropDownControl.GetItemByText(oConditionTypeItem.Text);
             if (row.Cells["Relationship"].DropDownControl.SelectedItem == null)
             {
-                oConditionTypeItem = new iGDropDownListItem(ConditionTypes.EqualTo, "=");
+                oConditionTypeItem = new iGDropDownListItem(ConditionTypes.Equal, "=");
                 row.Cells["Relationship"].DropDownControl.SelectedItem = row.Cells["Relationship"].DropDownControl.GetItemByText(oConditionTypeItem.Text);
             }
             row.Cells["Relationship"].Value = oConditionTypeItem.Value.ToString();
@@ -341,7 +336,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             if (item2 != null && item2.Value != null)
                 row.Cells["Value"].Value = item2.Value.ToString();
             // Grille rows never take a visibility value either.
-            if (m_bSetVisibilityColumnData) this.DisableCell(row.Cells[COLKEY_VISIBILITY]);
+            if (m_bSetVisibilityColumnData) DisableCell(row.Cells[COLKEY_VISIBILITY]);
         }
 
         /// <summary>
@@ -352,7 +347,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
         /// <param name="SourceQuestion">The question that defines the secondary target condition.</param>
         private void PopulateSecondaryTargetConditionRow(BOMRule SourceRule, SimpleRuleQuestion SourceQuestion)
         {
-            // Stays null unless the question type is ParentAssembly, BaseUnit or ParentPart. The
+            // Stays null unless the question type is TargetAssembly, TargetBaseUnit or TargetPart. The
             // loop that builds the value list needs one of those three types.
             KeyValuePair<string, string>[] kvpItems = null;
 
@@ -368,7 +363,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
             switch (SourceQuestion.Type)
             {
-                case SimpleRuleQuestionTypes.ParentAssembly:
+                case SimpleRuleQuestionTypes.TargetAssembly:
                     row.Cells["Field"].Value = "Parent Assembly";
                     row.Cells["Field"].AuxValue = this.GetFieldAuxValue("SecondaryTargets", "ParentAssembly", string.Empty, string.Empty);
                     row.Tag += "Parent Assembly";
@@ -378,7 +373,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                     row.Tag = row.Tag + "^" + Convert.ToInt32(BOMLookupColumnTypes.BOM).ToString();
                     kvpItems = CoreRoutines.GetBOMAssemblies();
                     break;
-                case SimpleRuleQuestionTypes.BaseUnit:
+                case SimpleRuleQuestionTypes.TargetBaseUnit:
                     row.Cells["Field"].Value = "Base Unit";
                     row.Cells["Field"].AuxValue = this.GetFieldAuxValue("SecondaryTargets", "BaseUnit", string.Empty, string.Empty);
                     row.Tag += "Base Unit";
@@ -405,7 +400,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                             break;
                     }
                     break;
-                case SimpleRuleQuestionTypes.ParentPart:
+                case SimpleRuleQuestionTypes.TargetPart:
                     row.Cells["Field"].Value = "Parent Part";
                     row.Cells["Field"].AuxValue = this.GetFieldAuxValue("SecondaryTargets", "ParentPart", string.Empty, string.Empty);
                     row.Tag += "Parent Part";
@@ -427,15 +422,15 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             iGDropDownListItem oConditionTypeItem = null;
             switch (SourceQuestion.Type)
             {
-                case SimpleRuleQuestionTypes.ParentAssembly:
+                case SimpleRuleQuestionTypes.TargetAssembly:
                     oConditionTypeDescriptorAttribute = ConditionTypeDescriptorAttribute.GetAttribute(((SimpleRule)SourceRule).ConditionTypes.TargetAssemblyCondition);
                     oConditionTypeItem = new iGDropDownListItem(((SimpleRule)SourceRule).ConditionTypes.TargetAssemblyCondition, oConditionTypeDescriptorAttribute.VBDescription);
                     break;
-                case SimpleRuleQuestionTypes.BaseUnit:
+                case SimpleRuleQuestionTypes.TargetBaseUnit:
                     oConditionTypeDescriptorAttribute = ConditionTypeDescriptorAttribute.GetAttribute(((SimpleRule)SourceRule).ConditionTypes.TargetBaseUnitCondition);
                     oConditionTypeItem = new iGDropDownListItem(((SimpleRule)SourceRule).ConditionTypes.TargetBaseUnitCondition, oConditionTypeDescriptorAttribute.VBDescription);
                     break;
-                case SimpleRuleQuestionTypes.ParentPart:
+                case SimpleRuleQuestionTypes.TargetPart:
                     oConditionTypeDescriptorAttribute = ConditionTypeDescriptorAttribute.GetAttribute(((SimpleRule)SourceRule).ConditionTypes.TargetPartCondition);
                     oConditionTypeItem = new iGDropDownListItem(((SimpleRule)SourceRule).ConditionTypes.TargetPartCondition, oConditionTypeDescriptorAttribute.VBDescription);
                     break;
@@ -443,7 +438,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             row.Cells["Relationship"].DropDownControl.SelectedItem = row.Cells["Relationship"].DropDownControl.GetItemByText(oConditionTypeItem.Text);
             if (row.Cells["Relationship"].DropDownControl.SelectedItem == null)
             {
-                oConditionTypeItem = new iGDropDownListItem(ConditionTypes.EqualTo, "=");
+                oConditionTypeItem = new iGDropDownListItem(ConditionTypes.Equal, "=");
                 row.Cells["Relationship"].DropDownControl.SelectedItem = row.Cells["Relationship"].DropDownControl.GetItemByText(oConditionTypeItem.Text);
             }
             row.Cells["Relationship"].Value = oConditionTypeItem.Value.ToString();
@@ -458,9 +453,9 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             {
                 iGDropDownListItem item = new iGDropDownListItem(kvp.Value, kvp.Key);
                 dl2.Items.Add(item);
-                if ((SourceQuestion.Type == SimpleRuleQuestionTypes.ParentAssembly && SourceRule.TargetAssemblyID.ToString() == kvp.Value) ||
-                    (SourceQuestion.Type == SimpleRuleQuestionTypes.BaseUnit && SourceRule.TargetBaseUnitID.ToString() == kvp.Value) ||
-                    (SourceQuestion.Type == SimpleRuleQuestionTypes.ParentPart && SourceRule.TargetPartID.ToString() == kvp.Value))
+                if ((SourceQuestion.Type == SimpleRuleQuestionTypes.TargetAssembly && SourceRule.TargetAssemblyID.ToString() == kvp.Value) ||
+                    (SourceQuestion.Type == SimpleRuleQuestionTypes.TargetBaseUnit && SourceRule.TargetBaseUnitID.ToString() == kvp.Value) ||
+                    (SourceQuestion.Type == SimpleRuleQuestionTypes.TargetPart && SourceRule.TargetPartID.ToString() == kvp.Value))
                         item2 = item;
             }
             row.Cells["Value"].DropDownControl = dl2;

@@ -5,9 +5,7 @@ using TenTec.Windows.iGridLib;
 using System.Reflection;
 using System.Windows.Forms;
 using WeltaRiaEditor.PKScriptGenerator;
-using ClassLibraryCore.DataAccess;
-using ClassLibraryCore.CoreRoutines;
-using WeltaRiaEditor.TemplatesLogicCore.CoreRoutines;
+using static WeltaRiaEditor.TemplatesLogicCore.CoreRoutines;
 using WeltaRiaEditor.TemplatesLogicCore;
 
 namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ConditionControls
@@ -75,7 +73,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             // so the row falls back to Equals shown as "=".
             if (row.Cells["Relationship"].DropDownControl.SelectedItem == null)
             {
-                oSourceRuleRelationshipType = new iGDropDownListItem(ConditionTypes.Equals, "=");
+                oSourceRuleRelationshipType = new iGDropDownListItem(ConditionTypes.Equal, "=");
                 row.Cells["Relationship"].DropDownControl.SelectedItem = (iGDropDownListItem)row.Cells["Relationship"].DropDownControl.GetItemByText(oSourceRuleRelationshipType.Text);
             }
             // Value is taken from oSourceRuleRelationshipType, which was replaced in the fallback,
@@ -86,7 +84,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
             switch (SourceQuestion.Type)
             {
-                case SimpleRuleQuestionTypes.Window:
+                case SimpleRuleQuestionTypes.WindowQuestion:
 
                     strQuestionTableName = "Questions";
                     strAnswerJoinTableName = "WindowQuestionsToAnswers";
@@ -107,7 +105,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                     // type>^<id>^G^Q^1".
                     row.Tag = @"Window\Window QA\" + SourceQuestion.GroupName + @"\" + SourceQuestion.QuestionName;
                     row.Tag += "^" + Convert.ToInt32(BOMLookupColumnTypes.NormalCustom).ToString() +
-                               "^" + Convert.ToInt32(SimpleRuleQuestionTypes.Window).ToString() +
+                               "^" + Convert.ToInt32(SimpleRuleQuestionTypes.WindowQuestion).ToString() +
                                "^" + SourceQuestion.QuestionID +
                                "^" + SourceQuestion.GroupName +
                                "^" + SourceQuestion.QuestionName +
@@ -117,7 +115,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                     row.Cells["Field"].AuxValue = GetFieldAuxValue("Window", "WindowQA", SourceQuestion.GroupID.ToString(), SourceQuestion.QuestionName);
                     break;
 
-                case SimpleRuleQuestionTypes.Wrapping:
+                case SimpleRuleQuestionTypes.WrappingQuestion:
 
                     strQuestionTableName = "WrappingQuestions";
                     strAnswerJoinTableName = "WrapQuestionsToAnswers";
@@ -130,7 +128,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
                     row.Tag = @"Wrapping\Wrapping QA\" + SourceQuestion.GroupName + @"\" + SourceQuestion.QuestionName;
                     row.Tag += "^" + Convert.ToInt32(BOMLookupColumnTypes.NormalCustom).ToString() +
-                               "^" + Convert.ToInt32(SimpleRuleQuestionTypes.Wrapping).ToString() +
+                               "^" + Convert.ToInt32(SimpleRuleQuestionTypes.WrappingQuestion).ToString() +
                                "^" + SourceQuestion.QuestionID +
                                "^" + SourceQuestion.GroupName +
                                "^" + SourceQuestion.QuestionName +
@@ -336,7 +334,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
             if (row.Cells["Relationship"].DropDownControl.SelectedItem == null)
             {
-                oSourceRuleRelationshipType = new iGDropDownListItem(ConditionTypes.Equals, "=");
+                oSourceRuleRelationshipType = new iGDropDownListItem(ConditionTypes.Equal, "=");
                 row.Cells["Relationship"].DropDownControl.SelectedItem = (iGDropDownListItem)row.Cells["Relationship"].DropDownControl.GetItemByText(oSourceRuleRelationshipType.Text);
             }
 
@@ -351,13 +349,13 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
             switch (SourceQuestion.Type)
             {
-                case SimpleRuleQuestionTypes.Window:
+                case SimpleRuleQuestionTypes.WindowQuestion:
 
                     row.Tag = @"Window\Window QA\" + SourceQuestion.GroupName + @"\" + SourceQuestion.QuestionName;
                     // The last Tag field "2" marks this row as free text. The rest of the format
                     // matches the multiple-choice rows.
                     row.Tag += "^" + Convert.ToInt32(BOMLookupColumnTypes.NormalCustom).ToString() +
-                               "^" + Convert.ToInt32(SimpleRuleQuestionTypes.Window).ToString() +
+                               "^" + Convert.ToInt32(SimpleRuleQuestionTypes.WindowQuestion).ToString() +
                                "^" + SourceQuestion.QuestionID +
                                "^" + SourceQuestion.GroupName +
                                "^" + SourceQuestion.QuestionName +
@@ -367,11 +365,11 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                     row.Cells["Field"].AuxValue = GetFieldAuxValue("Window", "WindowQA", SourceQuestion.GroupID.ToString(), SourceQuestion.QuestionName);
                     break;
 
-                case SimpleRuleQuestionTypes.Wrapping:
+                case SimpleRuleQuestionTypes.WrappingQuestion:
 
                     row.Tag = @"Wrapping\Wrapping QA\" + SourceQuestion.GroupName + @"\" + SourceQuestion.QuestionName;
                     row.Tag += "^" + Convert.ToInt32(BOMLookupColumnTypes.NormalCustom).ToString() +
-                               "^" + Convert.ToInt32(SimpleRuleQuestionTypes.Wrapping).ToString() +
+                               "^" + Convert.ToInt32(SimpleRuleQuestionTypes.WrappingQuestion).ToString() +
                                "^" + SourceQuestion.QuestionID +
                                "^" + SourceQuestion.GroupName +
                                "^" + SourceQuestion.QuestionName +
@@ -470,12 +468,12 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
             switch (SourceQuestion.Type)
             {
-                case SimpleRuleQuestionTypes.Window:
+                case SimpleRuleQuestionTypes.WindowQuestion:
 
                     row.Tag = @"Window\Window QA\" + SourceQuestion.GroupName + @"\" + SourceQuestion.QuestionName;
                     // The last Tag field "3" marks this row as numeric.
                     row.Tag += "^" + Convert.ToInt32(BOMLookupColumnTypes.NormalCustom).ToString() +
-                               "^" + Convert.ToInt32(SimpleRuleQuestionTypes.Window).ToString() +
+                               "^" + Convert.ToInt32(SimpleRuleQuestionTypes.WindowQuestion).ToString() +
                                "^" + SourceQuestion.QuestionID +
                                "^" + SourceQuestion.GroupName +
                                "^" + SourceQuestion.QuestionName +
@@ -485,11 +483,11 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                     row.Cells["Field"].AuxValue = GetFieldAuxValue("Window", "WindowQA", SourceQuestion.GroupID.ToString(), SourceQuestion.QuestionName);
                     break;
 
-                case SimpleRuleQuestionTypes.Wrapping:
+                case SimpleRuleQuestionTypes.WrappingQuestion:
 
                     row.Tag = @"Wrapping\Wrapping QA\" + SourceQuestion.GroupName + @"\" + SourceQuestion.QuestionName;
                     row.Tag += "^" + Convert.ToInt32(BOMLookupColumnTypes.NormalCustom).ToString() +
-                               "^" + Convert.ToInt32(SimpleRuleQuestionTypes.Wrapping).ToString() +
+                               "^" + Convert.ToInt32(SimpleRuleQuestionTypes.WrappingQuestion).ToString() +
                                "^" + SourceQuestion.QuestionID +
                                "^" + SourceQuestion.GroupName +
                                "^" + SourceQuestion.QuestionName +

@@ -9,7 +9,6 @@ using TenTec.Windows.iGridLib;
 using WeltaRia;
 using WeltaRiaEditor.PKScriptGenerator;
 using WeltaRiaEditor.TemplatesLogicCore;
-using WeltaRiaEditor.TemplatesLogicCore.CoreRoutines;
 using WeltaRiaEditor.RuleBuilder.UI.Forms;
 
 namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ConditionControls
@@ -47,7 +46,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                 // dispatches on its ColumnType, and for secondary targets also on SRQ.Type.
                 BOMLookupColumn newColumn = new BOMLookupColumn(-1, BOMLookupColumnTypes.SecondaryTargetColumn);
                 newColumn.SRQ = new SimpleRuleQuestion();
-                newColumn.SRQ.Type = SimpleRuleQuestionTypes.BaseUnit;
+                newColumn.SRQ.Type = SimpleRuleQuestionTypes.TargetBaseUnit;
                 newSecNode.Tag = newColumn;
                 tvAvailableFields.Nodes["SecondaryTargets"].Nodes.Add(newSecNode);
 
@@ -75,7 +74,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                         newSecNode.Text = "Parent Assembly";
                         newColumn = new BOMLookupColumn(-1, BOMLookupColumnTypes.SecondaryTargetColumn);
                         newColumn.SRQ = new SimpleRuleQuestion();
-                        newColumn.SRQ.Type = SimpleRuleQuestionTypes.ParentAssembly;
+                        newColumn.SRQ.Type = SimpleRuleQuestionTypes.TargetAssembly;
                         newSecNode.Tag = newColumn;
                         tvAvailableFields.Nodes["SecondaryTargets"].Nodes.Add(newSecNode);
                         break;
@@ -94,7 +93,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                         newSecNode.Text = "Parent Part";
                         newColumn = new BOMLookupColumn(-1, BOMLookupColumnTypes.SecondaryTargetColumn);
                         newColumn.SRQ = new SimpleRuleQuestion();
-                        newColumn.SRQ.Type = SimpleRuleQuestionTypes.ParentPart;
+                        newColumn.SRQ.Type = SimpleRuleQuestionTypes.TargetPart;
                         newSecNode.Tag = newColumn;
                         tvAvailableFields.Nodes["SecondaryTargets"].Nodes.Add(newSecNode);
                         break;
@@ -362,7 +361,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                         BOMLookupColumn column = new BOMLookupColumn(-1, BOMLookupColumnTypes.QuestionColumn);
 
                         SimpleRuleQuestion sRQuestion = new SimpleRuleQuestion();
-                        sRQuestion.Type = SimpleRuleQuestionTypes.QuestionAsCondition;
+                        sRQuestion.Type = SimpleRuleQuestionTypes.WindowQuestion;
                         sRQuestion.QuestionID = (Guid)drQ["QuestionID"];
                         sRQuestion.QuestionName = drQ["BackendName"].ToString();
                         sRQuestion.GroupName = dr["BackendName"].ToString();
@@ -384,7 +383,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             if (ShowWrappingQAConditions)
             {
                 // Mirrors the Window QA build, but reads the wrapping tables and tags questions as
-                // WrappingQAAsCondition.
+                // WrappingQuestion.
                 DataSet ds = CoreRoutines.SqlRoutines.ExecuteSQLQuery(CoreSettings.CurrentSystemSettings.ParadigmPlusConnectionString, "SELECT BackendName, GroupID FROM WrappingQuestionGroups ORDER BY GroupOrder");
                 foreach (DataRow dr in ds.Tables[0].Rows)
                 {
@@ -395,7 +394,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                         BOMLookupColumn column = new BOMLookupColumn(-1, BOMLookupColumnTypes.QuestionColumn);
 
                         SimpleRuleQuestion sRQuestion = new SimpleRuleQuestion();
-                        sRQuestion.Type = SimpleRuleQuestionTypes.WrappingQAAsCondition;
+                        sRQuestion.Type = SimpleRuleQuestionTypes.WrappingQuestion;
                         sRQuestion.QuestionID = (Guid)drQ["QuestionID"];
                         sRQuestion.QuestionName = drQ["BackendName"].ToString();
                         sRQuestion.GroupName = dr["BackendName"].ToString();
@@ -421,7 +420,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                 {
                     BOMLookupColumn column = new BOMLookupColumn(-1, BOMLookupColumnTypes.QuestionColumn);
                     SimpleRuleQuestion sRQuestion = new SimpleRuleQuestion();
-                    sRQuestion.Type = SimpleRuleQuestionTypes.GrilleQAAsCondition;
+                    sRQuestion.Type = SimpleRuleQuestionTypes.Grille;
                     sRQuestion.QuestionID = (Guid)dr["QuestionID"];
                     sRQuestion.QuestionName = dr["BackendName"].ToString();
                     sRQuestion.QuestionType = (QuestionTypes)Int32.Parse(dr["QuestionType"].ToString());
@@ -514,7 +513,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
                         case BOMLookupColumnTypes.QuestionColumn:
                         case BOMLookupColumnTypes.WindowDimension:
-                            QuestionConditionTypes oQuestionConditionType = QuestionConditionTypes.None;
+                            QuestionConditionTypes oQuestionConditionType = QuestionConditionTypes.NotSpecified;
                             // This sets the flag on the object stored in the node's Tag, so it
                             // stays set the next time the same node is used.
                             newColumn.SRQ.CheckVisibility = true;
@@ -523,19 +522,19 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                             {
                                 // Boolean questions are entered as multi-choice conditions.
                                 case QuestionTypes.Boolean:
-                                    oQuestionConditionType = QuestionConditionTypes.MultiChoiceQuestion;
+                                    oQuestionConditionType = QuestionConditionTypes.MultiChoiceAnswer;
                                     break;
                                 case QuestionTypes.MultiChoice:
                                     // A preset m_oInsertQuestionConditionType skips the dialog. If
-                                    // the user cancels the dialog, the type stays None and no row
+                                    // the user cancels the dialog, the type stays NotSpecified and no row
                                     // is added.
-                                    if (m_oInsertQuestionConditionType == QuestionConditionTypes.None)
+                                    if (m_oInsertQuestionConditionType == QuestionConditionTypes.NotSpecified)
                                     {
                                         SelectQuestionTypeForm oSelectQuestionTypeForm = new SelectQuestionTypeForm();
                                         if (this.ParentForm != null)
                                             oSelectQuestionTypeForm.Icon = this.ParentForm.Icon;
-                                        oSelectQuestionTypeForm.AvailableQuestionTypes.Add(new KeyValuePair<String, QuestionConditionTypes>("Multi-Choice", QuestionConditionTypes.MultiChoiceQuestion));
-                                        oSelectQuestionTypeForm.AvailableQuestionTypes.Add(new KeyValuePair<String, QuestionConditionTypes>("Free Numeric", QuestionConditionTypes.FreeNumericQuestion));
+                                        oSelectQuestionTypeForm.AvailableQuestionTypes.Add(new KeyValuePair<String, QuestionConditionTypes>("Multi-Choice", QuestionConditionTypes.MultiChoiceAnswer));
+                                        oSelectQuestionTypeForm.AvailableQuestionTypes.Add(new KeyValuePair<String, QuestionConditionTypes>("Free Numeric", QuestionConditionTypes.FreeNumeric));
                                         if (oSelectQuestionTypeForm.ShowDialog(this) == DialogResult.OK)
                                             oQuestionConditionType = oSelectQuestionTypeForm.SelectedQuestionConditionType;
                                     }
@@ -543,24 +542,24 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                                         oQuestionConditionType = m_oInsertQuestionConditionType;
                                     break;
                                 case QuestionTypes.FreeText:
-                                    oQuestionConditionType = QuestionConditionTypes.FreeTextQuestion;
+                                    oQuestionConditionType = QuestionConditionTypes.FreeText;
                                     break;
                                 case QuestionTypes.FreeNumeric:
-                                    oQuestionConditionType = QuestionConditionTypes.FreeNumericQuestion;
+                                    oQuestionConditionType = QuestionConditionTypes.FreeNumeric;
                                     break;
                             }
 
-                            if (oQuestionConditionType != QuestionConditionTypes.None)
+                            if (oQuestionConditionType != QuestionConditionTypes.NotSpecified)
                             {
                                 switch (oQuestionConditionType)
                                 {
-                                    case QuestionConditionTypes.MultiChoiceQuestion:
+                                    case QuestionConditionTypes.MultiChoiceAnswer:
                                         PopulateMultiChoiceQuestionConditionRow(SourceRule, newColumn.SRQ);
                                         break;
-                                    case QuestionConditionTypes.FreeTextQuestion:
+                                    case QuestionConditionTypes.FreeText:
                                         PopulateFreeTextQuestionConditionRow(SourceRule, newColumn.SRQ);
                                         break;
-                                    case QuestionConditionTypes.FreeNumericQuestion:
+                                    case QuestionConditionTypes.FreeNumeric:
                                         PopulateFreeNumericQuestionConditionRow(SourceRule, newColumn.SRQ);
                                         break;
                                 }

@@ -14,19 +14,6 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
     {
         private iGrid iGridConditions;
         /// <summary>
-        /// set by the rule builder class to indicate the rule to be edited.
-        /// </summary>
-        public SimpleRule SourceRule { get; set; }
-
-        /// <summary>
-        /// type of rule detail control this control is.
-        /// </summary>
-        public override RuleDetailControlTypes Type
-        {
-            get { return RuleDetailControlTypes.Condition; }
-        }
-
-        /// <summary>
         /// Method that handles the parsing of all the conditions of a rule for editing.
         /// </summary>
         private void GetRuleConditions(SimpleRule Rule)
@@ -116,7 +103,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                     // Any other question condition type falls through the switch and adds no row.
                     switch (Rule.Source.QuestionConditionType)
                     {
-                        case QuestionConditionTypes.MultipleChoice:
+                        case QuestionConditionTypes.MultiChoiceAnswer:
                             PopulateMultiChoiceQuestionConditionRow(Rule, Rule.Source);
                             break;
                         case QuestionConditionTypes.FreeText:
@@ -166,7 +153,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                     if ((Rule as BOMRule).TargetAssemblyID > 0)
                     {
                         SimpleRuleQuestion targetBomAssemblyComponentQuestion = new SimpleRuleQuestion();
-                        targetBomAssemblyComponentQuestion.Type = SimpleRuleQuestionTypes.BOMHierarchy;
+                        targetBomAssemblyComponentQuestion.Type = SimpleRuleQuestionTypes.TargetAssembly;
                         PopulateSecondaryTargetConditionRow(Rule as BOMRule, targetBomAssemblyComponentQuestion);
                     }
                     break;
@@ -184,7 +171,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                     if ((Rule as BOMRule).TargetPartID > 0)
                     {
                         SimpleRuleQuestion bomPartComponentQuestion = new SimpleRuleQuestion();
-                        bomPartComponentQuestion.Type = SimpleRuleQuestionTypes.BOMItemCatalog;
+                        bomPartComponentQuestion.Type = SimpleRuleQuestionTypes.TargetPart;
                         PopulateSecondaryTargetConditionRow(Rule as BOMRule, bomPartComponentQuestion);
                         break;
                     }
@@ -196,7 +183,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             if (CoreRoutines.IsBOMRule(Rule) && (Rule as BOMRule).TargetBaseUnitID > 0)
             {
                 SimpleRuleQuestion baseUnitComponentQuestion = new SimpleRuleQuestion();
-                baseUnitComponentQuestion.Type = SimpleRuleQuestionTypes.BaseUnitCatalog;
+                baseUnitComponentQuestion.Type = SimpleRuleQuestionTypes.TargetBaseUnit;
                 PopulateSecondaryTargetConditionRow(Rule as BOMRule, baseUnitComponentQuestion);
             }
 

@@ -77,17 +77,17 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             // value as "already taken" and starts a new rule when it sees one, so these resets
             // must match the checks below.
             SourceRule.SeriesID = 0;
-            SourceRule.ProductType = ProductTypes.Undetermined;
-            SourceRule.Shape = WindowTypes.Undetermined;
-            SourceRule.BaseProductType = ProductTypes.Undetermined;
+            SourceRule.ProductType = ProductTypes.NotSpecified;
+            SourceRule.Shape = WindowTypes.NotSet;
+            SourceRule.BaseProductType = ProductTypes.NotSpecified;
             SourceRule.ProductConfiguration = ProductConfigurations.None;
             SourceRule.SubUnitType = SubUnitTypes.None;
             SourceRule.SubUnitName = null;
             SourceRule.CustomConditionFunctionID = 0;
             SourceRule.CustomConditionFunction = null;
-            SourceRule.CustomSizing = CustomSizings.SystemSizeProduct;
-            SourceRule.WindowLocation = StandardWindowLocations.Undetermined;
-            SourceRule.ShapeGroup = ShapeGroups.None;
+            SourceRule.CustomSizing = CustomSizings.NotSpecified;
+            SourceRule.WindowLocation = StandardWindowLocations.NotSpecified;
+            SourceRule.ShapeGroup = ShapeGroups.NotSpecified;
 
             // The condition-designation ID is kept here because GetDefault replaces the object. It
             // is written back onto the final rule so the stored designation record is reused.
@@ -233,7 +233,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                                         sFieldType = "Series Template";
                                         break;
                                     case TemplateTypes.ProductType:
-                                        if (oRuleToUse.ProductType != ProductTypes.Undetermined)
+                                        if (oRuleToUse.ProductType != ProductTypes.NotSpecified)
                                         {
                                             oRuleToUse = SetupNewRuleToUse();
                                             bPreserveMultiQuestionRules = false;
@@ -242,7 +242,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                                         sFieldType = "Product Type Template";
                                         break;
                                     case TemplateTypes.Shape:
-                                        if (oRuleToUse.Shape != WindowTypes.Undetermined)
+                                        if (oRuleToUse.Shape != WindowTypes.NotSet)
                                         {
                                             oRuleToUse = SetupNewRuleToUse();
                                             bPreserveMultiQuestionRules = false;
@@ -251,7 +251,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                                         sFieldType = "Shape Template";
                                         break;
                                     case TemplateTypes.BaseProductType:
-                                        if (oRuleToUse.BaseProductType != ProductTypes.Undetermined)
+                                        if (oRuleToUse.BaseProductType != ProductTypes.NotSpecified)
                                         {
                                             oRuleToUse = SetupNewRuleToUse();
                                             bPreserveMultiQuestionRules = false;
@@ -308,16 +308,16 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                                     {
                                         oRuleToUse.Source.CheckVisibility = (bool)row.Cells[COLKEY_VISIBILITY].Value;
                                     }
-                                    // Answer conditions compare by answer name. Value and
-                                    // NumericPrecision conditions compare by answer value. Any
+                                    // Multi-choice conditions compare by answer name. Free text and
+                                    // free numeric conditions compare by answer value. Any
                                     // other condition type stores neither.
                                     switch (oRuleToUse.Source.QuestionConditionType)
                                     {
-                                        case QuestionConditionTypes.Answer:
+                                        case QuestionConditionTypes.MultiChoiceAnswer:
                                             oRuleToUse.Source.AnswerName = sValue;
                                             break;
-                                        case QuestionConditionTypes.Value:
-                                        case QuestionConditionTypes.NumericPrecision:
+                                        case QuestionConditionTypes.FreeText:
+                                        case QuestionConditionTypes.FreeNumeric:
                                             oRuleToUse.Source.AnswerValue = sValue;
                                             break;
                                     }
@@ -353,11 +353,11 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                                     }
                                     switch (oRuleToUse.Source.QuestionConditionType)
                                     {
-                                        case QuestionConditionTypes.Answer:
+                                        case QuestionConditionTypes.MultiChoiceAnswer:
                                             oRuleToUse.Source.AnswerName = sValue;
                                             break;
-                                        case QuestionConditionTypes.Value:
-                                        case QuestionConditionTypes.NumericPrecision:
+                                        case QuestionConditionTypes.FreeText:
+                                        case QuestionConditionTypes.FreeNumeric:
                                             oRuleToUse.Source.AnswerValue = sValue;
                                             break;
                                     }
@@ -401,7 +401,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                         }
                         else if (row.Cells["Field"].Value.ToString() == "Custom Sizing")
                         {
-                            if (oRuleToUse.CustomSizing != CustomSizings.SystemSizeProduct)
+                            if (oRuleToUse.CustomSizing != CustomSizings.NotSpecified)
                             {
                                 oRuleToUse = SetupNewRuleToUse();
                                 bPreserveMultiQuestionRules = false;
@@ -412,7 +412,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                         }
                         else if (row.Cells["Field"].Value.ToString() == "Window Location")
                         {
-                            if (oRuleToUse.WindowLocation != StandardWindowLocations.Undetermined)
+                            if (oRuleToUse.WindowLocation != StandardWindowLocations.NotSpecified)
                             {
                                 oRuleToUse = SetupNewRuleToUse();
                                 bPreserveMultiQuestionRules = false;
@@ -422,7 +422,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                         }
                         else if (row.Cells["Field"].Value.ToString() == "Shape Type")
                         {
-                            if (oRuleToUse.ShapeGroup != ShapeGroups.None)
+                            if (oRuleToUse.ShapeGroup != ShapeGroups.NotSpecified)
                             {
                                 oRuleToUse = SetupNewRuleToUse();
                                 bPreserveMultiQuestionRules = false;

@@ -71,12 +71,12 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             {
               switch (SourceRule.RuleType)
               {
-                case SimpleRuleTypes.SetParametricDrawing:
+                case SimpleRuleTypes.SwitchDrawingParametric:
                 {
                   oRuleToReturn = new SetParametricDrawingRule();
                   break;
                 }
-                case SimpleRuleTypes.SetParameterValueDrawing:
+                case SimpleRuleTypes.SetDrawingParameterValue:
                 {
                   oRuleToReturn = new SetParameterValueDrawingRule();
                   break;
@@ -296,7 +296,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             // At this time, I was feeling a little lazy to figure out if the removal of a return type requires an update to the name or the value,
             // so we'll just call a refresh of everything we get from the database.
 
-            if (CustomFunctionType != CustomFunctionTypes.None)
+            if (CustomFunctionType != CustomFunctionTypes.NotSet)
             {
                 PopulateAvailableFieldTreeView(true, true);
 
@@ -447,7 +447,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
                                     switch (oRelationship)
                                     {
-                                        case QuestionConditionTypes.Numeric:
+                                        case QuestionConditionTypes.FreeNumeric:
                                             float oValue = 0.0f;
                                             if (!float.TryParse(oCell.Value.ToString(), out oValue))
                                             {
@@ -646,7 +646,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
         protected virtual void OnCustomFunctionTypeChanged()
         {
-            if (CustomFunctionType == CustomFunctionTypes.None)
+            if (CustomFunctionType == CustomFunctionTypes.NotSet)
             {
                 PopulateAvailableFieldTreeView(true, false);
             }

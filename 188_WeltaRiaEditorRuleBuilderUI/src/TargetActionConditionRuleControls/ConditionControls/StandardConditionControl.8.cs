@@ -222,7 +222,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                         AssignSelectedNode();
                         // Reset straight after use so later inserts do not inherit this pasted
                         // condition type.
-                        m_oInsertQuestionConditionType = QuestionConditionTypes.Unknown;
+                        m_oInsertQuestionConditionType = QuestionConditionTypes.NotSpecified;
 
                         if (iGridConditions.CurRow != null)
                         {

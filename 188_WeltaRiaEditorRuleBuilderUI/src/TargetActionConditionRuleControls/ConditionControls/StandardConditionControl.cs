@@ -242,10 +242,10 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                     = (iGDropDownListItem)iGRow.Cells["Relationship"].DropDownControl.GetItemByText(_oRelationshipListItem.Text);
 
                 // A rule whose condition type is not offered by this row's relationship list falls
-                // back to "=" (IsEqualTo), so the row never shows an empty relationship.
+                // back to "=" (Equal), so the row never shows an empty relationship.
                 if (iGRow.Cells["Relationship"].DropDownControl.SelectedItem == null)
                 {
-                    _oRelationshipListItem = new iGDropDownListItem(ConditionTypes.IsEqualTo, "=");
+                    _oRelationshipListItem = new iGDropDownListItem(ConditionTypes.Equal, "=");
                     iGRow.Cells["Relationship"].DropDownControl.SelectedItem
                         = (iGDropDownListItem)iGRow.Cells["Relationship"].DropDownControl.GetItemByText(_oRelationshipListItem.Text);
                 }
@@ -313,7 +313,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
                 if (iGRow.Cells["Relationship"].DropDownControl.SelectedItem == null)
                 {
-                    _oRelationshipListItem = new iGDropDownListItem(ConditionTypes.IsEqualTo, "=");
+                    _oRelationshipListItem = new iGDropDownListItem(ConditionTypes.Equal, "=");
                     iGRow.Cells["Relationship"].DropDownControl.SelectedItem
                         = (iGDropDownListItem)iGRow.Cells["Relationship"].DropDownControl.GetItemByText(_oRelationshipListItem.Text);
                 }
@@ -399,7 +399,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
                 if (iGRow.Cells["Relationship"].DropDownControl.SelectedItem == null)
                 {
-                    _oRelationshipListItem = new iGDropDownListItem(ConditionTypes.IsEqualTo, "=");
+                    _oRelationshipListItem = new iGDropDownListItem(ConditionTypes.Equal, "=");
                     iGRow.Cells["Relationship"].DropDownControl.SelectedItem
                         = (iGDropDownListItem)iGRow.Cells["Relationship"].DropDownControl.GetItemByText(_oRelationshipListItem.Text);
                 }
@@ -477,7 +477,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
                 if (iGRow.Cells["Relationship"].DropDownControl.SelectedItem == null)
                 {
-                    _oRelationshipListItem = new iGDropDownListItem(ConditionTypes.IsEqualTo, "=");
+                    _oRelationshipListItem = new iGDropDownListItem(ConditionTypes.Equal, "=");
                     iGRow.Cells["Relationship"].DropDownControl.SelectedItem
                         = (iGDropDownListItem)iGRow.Cells["Relationship"].DropDownControl.GetItemByText(_oRelationshipListItem.Text);
                 }
@@ -560,7 +560,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
 
                 if (iGRow.Cells["Relationship"].DropDownControl.SelectedItem == null)
                 {
-                    _oRelationshipListItem = new iGDropDownListItem(ConditionTypes.IsEqualTo, "=");
+                    _oRelationshipListItem = new iGDropDownListItem(ConditionTypes.Equal, "=");
                     iGRow.Cells["Relationship"].DropDownControl.SelectedItem
                         = (iGDropDownListItem)iGRow.Cells["Relationship"].DropDownControl.GetItemByText(_oRelationshipListItem.Text);
                 }

@@ -245,6 +245,12 @@ namespace ZALDETIA.CommonLibrary.CentralizedProductFiltering
             return document.OuterXml;
         }
 
+        /// <summary>Reads GetSerialization's XML (the configurator's CentralizedProductFilterRules).</summary>
+        public void LoadSerialization(string xml)
+        {
+            LoadBinarySerialization(string.IsNullOrEmpty(xml) ? null : System.Text.Encoding.UTF8.GetBytes(xml));
+        }
+
         public void LoadBinarySerialization(byte[] data)
         {
             Clear();

@@ -1,4 +1,4 @@
-namespace ZALDETIA.ZalnoTix.RuleBuilder.UI.TargetActionConditionRuleControls.ActionControls
+namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ActionControls
 {
     partial class BOMValueActionControl
     {

@@ -3,8 +3,10 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using System.Windows.Forms;
 using System.Data;
+using WeltaRiaEditor.PKScriptGenerator;
+using WeltaRiaEditor.TemplatesLogicCore;
 
-namespace ZALDETIA.ZalnoTix.RuleBuilder.UI.TargetActionConditionRuleControls.ActionControls
+namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.ActionControls
 {
     /// <summary>
     /// Action to allow the user to specify the value for the BOM
@@ -527,25 +529,25 @@ namespace ZALDETIA.ZalnoTix.RuleBuilder.UI.TargetActionConditionRuleControls.Act
             //Set the value modification
             switch (SourceRule.Action)
             {
-                case SRActions.SetBOMValue:
+                case SRActions.Set:
                     this.cbValueModificationType.SelectedItem = "Set the value to...";
                     break;
-                case SRActions.IncreaseBOMValueBy:
+                case SRActions.PlusEquals:
                     this.cbValueModificationType.SelectedItem = "Increase the value by...";
                     break;
-                case SRActions.DecreaseBOMValueBy:
+                case SRActions.MinusEquals:
                     this.cbValueModificationType.SelectedItem = "Decrease the value by...";
                     break;
-                case SRActions.MultiplyBOMValueBy:
+                case SRActions.TimesEquals:
                     this.cbValueModificationType.SelectedItem = "Multiply the value by...";
                     break;
-                case SRActions.DivideBOMValueBy:
+                case SRActions.DivideEquals:
                     this.cbValueModificationType.SelectedItem = "Divide the value by...";
                     break;
-                case SRActions.SuffixWithBOMValue:
+                case SRActions.ConcatenateA2B:
                     this.cbValueModificationType.SelectedItem = "Suffix the value with...";
                     break;
-                case SRActions.PrefixWithBOMValue:
+                case SRActions.ConcatenateB2A:
                     this.cbValueModificationType.SelectedItem = "Prefix the value with...";
                     break;
             }            
@@ -605,7 +607,7 @@ namespace ZALDETIA.ZalnoTix.RuleBuilder.UI.TargetActionConditionRuleControls.Act
             }
 
             //Set the rounding directions
-            if (oBOMRule.RoundingDirection != RoundingDirections.Unknown)
+            if (oBOMRule.RoundingDirection != RoundingDirections.None)
             {
                 this.chkRoundResult.Checked = true;
                 this.cbxRoundingDirection.SelectedValue = oBOMRule.RoundingDirection;
@@ -627,25 +629,25 @@ namespace ZALDETIA.ZalnoTix.RuleBuilder.UI.TargetActionConditionRuleControls.Act
             switch (this.cbValueModificationType.SelectedItem.ToString())
             {
                 case "Set the value to...":
-                    SourceRule.Action = SRActions.SetBOMValue;
+                    SourceRule.Action = SRActions.Set;
                     break;
                 case "Increase the value by...":
-                    SourceRule.Action = SRActions.IncreaseBOMValueBy;
+                    SourceRule.Action = SRActions.PlusEquals;
                     break;
                 case "Decrease the value by...":
-                    SourceRule.Action = SRActions.DecreaseBOMValueBy;
+                    SourceRule.Action = SRActions.MinusEquals;
                     break;
                 case "Multiply the value by...":
-                    SourceRule.Action = SRActions.MultiplyBOMValueBy;
+                    SourceRule.Action = SRActions.TimesEquals;
                     break;
                 case "Divide the value by...":
-                    SourceRule.Action = SRActions.DivideBOMValueBy;
+                    SourceRule.Action = SRActions.DivideEquals;
                     break;
                 case "Suffix the value with...":
-                    SourceRule.Action = SRActions.SuffixWithBOMValue;
+                    SourceRule.Action = SRActions.ConcatenateA2B;
                     break;
                 case "Prefix the value with...":
-                    SourceRule.Action = SRActions.PrefixWithBOMValue;
+                    SourceRule.Action = SRActions.ConcatenateB2A;
                     break;
             }
 
@@ -768,7 +770,7 @@ namespace ZALDETIA.ZalnoTix.RuleBuilder.UI.TargetActionConditionRuleControls.Act
             }
             else
             {
-                oBOMRule.RoundingDirection = RoundingDirections.Unknown;
+                oBOMRule.RoundingDirection = RoundingDirections.None;
                 oBOMRule.RoundingPrecision = 0;
             }
 

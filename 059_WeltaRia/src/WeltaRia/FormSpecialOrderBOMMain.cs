@@ -1,0 +1,22 @@
+// FormSpecialOrderBOMMain: missing from the first commit; written from its caller (ModifyBom): the special order line's
+// bill of materials editor, the multi-level BOM dialog under the special order line's ID.
+using System;
+
+namespace WeltaRia
+{
+    public class FormSpecialOrderBOMMain : FormModifyBom
+    {
+        public FormSpecialOrderBOMMain(System.Drawing.Icon icon, string billOfMaterials, Guid lineItemID)
+            : base(icon, billOfMaterials)
+        {
+            LineItemID = lineItemID;
+        }
+
+        public Guid LineItemID { get; private set; }
+
+        public string BillOfMaterials
+        {
+            get { return XML; }
+        }
+    }
+}
