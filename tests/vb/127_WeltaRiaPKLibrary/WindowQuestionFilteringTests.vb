@@ -6,7 +6,7 @@ Imports WeltaRia
 Imports Xunit
 
 ''' <summary>PK 210's chain (097 -> 127) as the configurator reaches it: TelvoTia loads library\PK210.dll and creates the
-''' filtering class that stands (WindowQuestionFiltering, the class 150 names, is declared nowhere), whose rules then run on
+''' generated filtering class (WindowQuestionFiltering, the class 150 names, stands on it), whose rules then run on
 ''' the windows the test builds.</summary>
 Public Class WindowQuestionFilteringTests
     Private Shared Function PKFolder() As String

@@ -1,5 +1,5 @@
 ' Test doubles for the grille tests: a data layer that hands out the pattern given and one PK
-' class for WindowQuestionFiltering (210, which no part declares) and Pricing (235) that notes its calls.
+' class for WindowQuestionFiltering (210) and Pricing (235) that notes its calls.
 Imports System.Runtime.Remoting.Messaging
 Imports System.Runtime.Remoting.Proxies
 Imports WeltaRia
