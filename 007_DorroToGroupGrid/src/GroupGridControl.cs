@@ -211,6 +211,12 @@ namespace DorroTo.GroupGrid {
         }
 
         /// <summary>
+        /// The grid as the scheduler's screens create it, with their licence key; this grid checks no licence.
+        /// </summary>
+        public GroupGridControl(string licenseKey) : this() {
+        }
+
+        /// <summary>
         /// Appends one row. Row holds the cell values for each column in Columns, and index is the
         /// caller's row number, stored as the row's Tag and Key and passed to the formatters.
         /// </summary>

@@ -17,7 +17,7 @@ namespace WeltaRia.BusinessLogic
         /// Both field names and values were mapped.
         /// </summary>
         NameAndValueMapped,
-        // Named by 059's window and door configurator (appended).
-        Success = 3
+        // Named by 059's window and door configurator: a mapping that took both the name and the value.
+        Success = NameAndValueMapped
     }
 }

@@ -18,8 +18,9 @@ namespace WeltaRia.BusinessLogic
         InvalidCode = InvalidQuickCode,
         LayoutQuestion = NormalQuickCode,
         Success = OK,
-        // Named by 132's steps configurator (appended).
-        NeedAdditionalInformation = 6,
-        UnitInvalidated = 7
+        // Named by 132's steps configurator: a normal code (its layout questions asked next) and a code applied (the
+        // unit rebuilt).
+        NeedAdditionalInformation = NormalQuickCode,
+        UnitInvalidated = OK
     }
 }

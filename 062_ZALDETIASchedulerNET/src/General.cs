@@ -368,11 +368,12 @@ namespace ZALDETIA.SchedulerNET
         ShipmentCompletionReport,
         // Named by 199 (the item search prints item master labels).
         ItemMasterLabel,
-        // Named by 135's release to WIP and its view report.
+        // Named by 135's release to WIP (its paperwork, label and cut list reports, by the slots they fill) and its view
+        // report.
         PackList = ShopFloorPaperwork,
-        LabelInterfaceProcedure = Labels,
-        MachinePaperwork,
-        SchedulerView,
+        MachinePaperwork = Labels,
+        LabelInterfaceProcedure = CutList,
+        SchedulerView = ShipmentCompletionReport + 2,
         // Named by 104's ship date communications.
         ShipDateCommunication = ShipDateChangedCommunication
     }

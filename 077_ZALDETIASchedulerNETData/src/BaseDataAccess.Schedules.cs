@@ -726,7 +726,7 @@ namespace ZALDETIA.SchedulerNET
 
         /// <summary>
         /// Counts the items of the schedules of the type with the status (all of them with showAll) whose date of the
-        /// filter type falls in the range, into each view's paging (ItemCount).
+        /// filter type falls in the range: one count for the schedule type, written into each view's paging (ItemCount).
         /// </summary>
         public virtual void GetCountMasterScheduleViewList(ref MasterScheduleViewList views, ScheduleTypes scheduleType, AssemblyStatus status, bool showAll,
             DateTime startDate, DateTime endDate, FilterTypeDateSchedule dateFilter)
@@ -802,7 +802,8 @@ namespace ZALDETIA.SchedulerNET
             FillViewItems(view, "PMSWorkOrderViewItems", scheduleIDs, workOrderIDs, null, filterID, true);
         }
 
-        /// <summary>The assemblies of the batches (their IDs) as view items; an instruction given limits them to the assemblies that have it.</summary>
+        /// <summary>The assemblies of the batches (their IDs) as view items; an instruction given limits them to the assemblies that have it.
+        /// releasedOnly is not applied here or in the two below: no query in the checkout tells which rows a release marks.</summary>
         public virtual void GetAssemblySequenceViewItemsFromBatch(IView view, ArrayList batchIDs, string assemblyInstruction, bool releasedOnly)
         {
             BatchViewItems(view, "AssemblySequenceViewItems", batchIDs, assemblyInstruction, false);

@@ -23,7 +23,8 @@ namespace WeltaRia
             Load();
         }
 
-        /// <summary>The window and door configurator's: its user's configurator rights and the configuration file it was given.</summary>
+        /// <summary>The window and door configurator's: the settings of the configuration file it was given (the user's XML,
+        /// passed too, changes none of them).</summary>
         public ParadigmPlusAppConfig(string userXML, string configFile)
             : this(configFile)
         {

@@ -21,6 +21,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 	using ZALDETIA.CommonLibrary.Scheduling;
 	using ZALDETIA.CommonLibrary.Quotation;
 	using ZALDETIA.Errorhandler;
+	using Shipment = ZALDETIA.SchedulerNET.Shipment;
+	using ShipmentStatus = ZALDETIA.SchedulerNET.ShipmentStatus;
 	#endregion
 
 	#region SchedulerNET Assemblies
@@ -207,7 +209,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 			// can change after Initialize.
 			if (!m_oConfig.CanRemoveWorkOrderOnShipmentClose
 				&& m_oShipment != null
-				&& m_oShipment.Status == ShipmentStatus.SHIPPED)
+				&& m_oShipment.Status == ShipmentStatus.Shipped)
 			{
 				ShipmentStatusShipped = true;
 			}
@@ -1184,7 +1186,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
 				// Dropping into a shipped shipment is refused whatever
 				// CanRemoveWorkOrderOnShipmentClose says.
-				if (m_oShipment.Status != ShipmentStatus.SHIPPED)
+				if (m_oShipment.Status != ShipmentStatus.Shipped)
 
 				{
 					bool bNotSameShipZoneAndMethod = false;
@@ -1209,7 +1211,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 						foreach (WorkOrder oWorkOrder in alWorkOrders)
 						{
 							string sLocation = string.Empty;
-							WorkOrder oWO = m_oDataAccess.GetWorkOrderByWorkOrderID(oWorkOrder.WorkOrderID);
+							WorkOrder oWO = m_oDataAccess.GetWorkOrderByWorkOrderID(oWorkOrder.WorkOrderID.ToString());
 							if (oWO != null)
 							{
 								sLocation = oWO.Location;
@@ -1261,9 +1263,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 						{
 							WorkOrder oWorkOrder = alWorkOrders[i];
 
-							if (oWorkOrder.CurrentScheduledStatus == ScheduledStatus.COMPLETED
+							if (oWorkOrder.CurrentScheduledStatus == ScheduledStatus.Completed
 								|| oWorkOrder.CurrentScheduledStatus == ScheduledStatus.CLOSED
-								|| oWorkOrder.CurrentScheduledStatus == ScheduledStatus.SHIPPED)
+								|| oWorkOrder.CurrentScheduledStatus == ScheduledStatus.Shipped)
 							{
 								alWorkOrders.RemoveAt(i);
 							}
@@ -1297,7 +1299,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 								// and only for orders whose ship date would change.
 								if (m_oShipment.ShipDate != DateTime.MinValue && m_oConfig.SendShipDateCommunication)
 								{
-									WorkOrderList oList = m_oDataAccess.GetWorkOrdersWithChangedShipDate(alWorkOrders, m_oShipment.ShipDate, ShipDateCheckTypes.Shipping);
+									WorkOrderList oList = m_oDataAccess.GetWorkOrdersWithChangedShipDate(alWorkOrders, m_oShipment.ShipDate, (int)ShipDateCheckTypes.ShipmentShipDate);
 									if (oList.Count > 0)
 									{
 										FormChangeShipDate dlg = new FormChangeShipDate(true);
@@ -1344,14 +1346,14 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 						int iButton = -1;
 						// Shipment status is updated only for a shipment that has an ID. Otherwise
 						// -1 is passed on to the refresh event.
-						if (m_oShipment.ID != String.Empty)
+						if (m_oShipment.ID != 0)
 						{
 							iButton = m_oDataAccess.UpdateShipmentStatus((SqlConnection)null, m_oShipment.ID);
 						}
 
 						if (OnRefreshShipment != null)
 						{
-							OnRefreshShipment(m_oShipment.ID, iButton, m_WindowCount, string.Empty,-1,-1);
+							OnRefreshShipment(m_oShipment.ID, iButton, m_WindowCount, 0, -1,-1);
 						}
 					}
 
@@ -1384,7 +1386,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 				ShipmentStatusShipped = false;
 				if (!m_oConfig.CanRemoveWorkOrderOnShipmentClose
 					&& m_oShipment != null
-					&& m_oShipment.Status == ShipmentStatus.SHIPPED)
+					&& m_oShipment.Status == ShipmentStatus.Shipped)
 				{
 					ShipmentStatusShipped = true;
 				}
@@ -1398,7 +1400,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
 					if (alWorkOrderGroups.DragNDropSuccess && alWorkOrderGroups.Count > 0)
 					{
-						string sLocation = Guid.Empty.ToString();
+						int sLocation = 0;
 						if (alWorkOrderGroups.DragNDropTo == "baseShippingControl1")
 						{
 							// For the base shipping control, StatusMove 1 removes the groups from
@@ -1449,31 +1451,31 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 						{
 							if (alWorkOrderGroups.StatusMove == 1)
 							{
-								if (m_oShipment.ID != string.Empty)
+								if (m_oShipment.ID != 0)
 								{
 									iButton = m_oDataAccess.UpdateShipmentStatus((SqlConnection)null, m_oShipment.ID);
 								}
 
 								if (OnRefreshShipment != null)
 								{
-									OnRefreshShipment(m_oShipment.ID, iButton, -1, string.Empty, -1, -1);
+									OnRefreshShipment(m_oShipment.ID, iButton, -1, 0, -1, -1);
 								}
 
 								if (RefreshRemovedWorkOrderGroup != null)
 								{
-									RefreshRemovedWorkOrderGroup(alWorkOrderGroups, string.Empty);
+									RefreshRemovedWorkOrderGroup(alWorkOrderGroups, 0);
 								}
 							}
 							else if (alWorkOrderGroups.StatusMove == 2)
 							{
-								if (m_oShipment.ID != string.Empty)
+								if (m_oShipment.ID != 0)
 								{
 									iButton = m_oDataAccess.UpdateShipmentStatus((SqlConnection)null, m_oShipment.ID);
 								}
 
 								// Both the source and the destination shipment get their status
 								// recomputed, and both results are passed on to the refresh event.
-								if (sLocation != string.Empty)
+								if (sLocation != 0)
 								{
 									iButton2 = m_oDataAccess.UpdateShipmentStatus((SqlConnection)null, sLocation);
 								}
@@ -1486,12 +1488,12 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 						}
 						else if (alWorkOrderGroups.DragNDropTo == "advancedShippingControl1")
 						{
-							if (m_oShipment.ID != string.Empty)
+							if (m_oShipment.ID != 0)
 							{
 								iButton = m_oDataAccess.UpdateShipmentStatus((SqlConnection)null, m_oShipment.ID);
 							}
 
-							if (sLocation != string.Empty)
+							if (sLocation != 0)
 							{
 								iButton2 = m_oDataAccess.UpdateShipmentStatus((SqlConnection)null, sLocation);
 							}
@@ -1898,9 +1900,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 				}
 			}
 
-			string sShipmentID = oWorkOrderGroup.ShipmentID;
+			int sShipmentID = oWorkOrderGroup.ShipmentID;
 			int newButton = -1;
-			if (sShipmentID != string.Empty)
+			if (sShipmentID != 0)
 			{
 				newButton = m_oDataAccess.UpdateShipmentStatus((SqlConnection)null, sShipmentID);
 			}
@@ -1911,7 +1913,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 			}
 			if (OnRefreshShipment != null)
 			{
-				OnRefreshShipment(oWorkOrderGroup.ShipmentID, newButton, m_oShipment.TotalWindowCount, string.Empty,-1,-1);
+				OnRefreshShipment(oWorkOrderGroup.ShipmentID, newButton, m_oShipment.TotalWindowCount, 0, -1,-1);
 			}
 		}
 
@@ -1943,7 +1945,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             DialogResult iReturn = ZALDETIABox.Show("Do you want to reset the Quantity Loaded?", "Warning", MessageBoxButtons.YesNo);
             if (iReturn == DialogResult.Yes)
             {
-                string sShipmentID = Guid.Empty.ToString();
+                int sShipmentID = 0;
                 int newButton = -1;
                 for (int ngroup = 0; ngroup < alWorkOrderGroups.Count; ngroup++)
                 {
@@ -1977,7 +1979,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         }
                     }
                 }
-                if (sShipmentID != string.Empty)
+                if (sShipmentID != 0)
                 {
                     newButton = m_oDataAccess.UpdateShipmentStatus((SqlConnection)null, sShipmentID);
                 }
@@ -1986,9 +1988,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 {
                     PopulateListView();
                 }
-                if (OnRefreshShipment != null && sShipmentID != string.Empty)
+                if (OnRefreshShipment != null && sShipmentID != 0)
                 {
-                    OnRefreshShipment(sShipmentID, newButton, m_oShipment.TotalWindowCount, string.Empty, -1, -1);
+                    OnRefreshShipment(sShipmentID, newButton, m_oShipment.TotalWindowCount, 0, -1, -1);
                 }
 			}
 		}
@@ -2020,7 +2022,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 int nDropNumber = oAddDropNumber.DropNumber;
 
                 int newButton = -1;
-                string sShipmentID = Guid.Empty.ToString();
+                int sShipmentID = 0;
 
                 WorkOrderGroupList alWorkOrderGroupsNew = GetSelectedWOGroups();
                 for (int ngrp = 0; ngrp < alWorkOrderGroupsNew.Count; ngrp++)
@@ -2047,7 +2049,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
                     oWOGroup.DropNumber = nDropNumber;
                 }
-                if (sShipmentID != string.Empty)
+                if (sShipmentID != 0)
                 {
                     newButton = m_oDataAccess.UpdateShipmentStatus((SqlConnection)null, sShipmentID);
                 }
@@ -2058,7 +2060,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 }
                 if (OnRefreshShipment != null)
                 {
-                    OnRefreshShipment(sShipmentID, newButton, m_oShipment.TotalWindowCount, string.Empty, -1, -1);
+                    OnRefreshShipment(sShipmentID, newButton, m_oShipment.TotalWindowCount, 0, -1, -1);
                 }
             }
 
@@ -2078,7 +2080,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 			ShipmentStatusShipped = false;
 			if (!m_oConfig.CanRemoveWorkOrderOnShipmentClose
 				&& m_oShipment != null
-				&& m_oShipment.Status == ShipmentStatus.SHIPPED)
+				&& m_oShipment.Status == ShipmentStatus.Shipped)
 			{
 				ShipmentStatusShipped = true;
 			}
@@ -2212,7 +2214,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 			// iButton stays -1, because shipment status is not recomputed for a printed-flag
 			// reset.
 			int iButton = -1;
-			String sShipmentID = Guid.Empty.ToString();
+			int sShipmentID = 0;
 			for (int ngroup = 0; ngroup < alWorkOrderGroups.Count; ngroup++)
 			{
 				WorkOrderGroup oWOGroup = alWorkOrderGroups[ngroup];
@@ -2249,7 +2251,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 			}
 			if (OnRefreshShipment != null)
 			{
-				OnRefreshShipment(sShipmentID, iButton, m_oShipment.TotalWindowCount, string.Empty, -1, -1);
+				OnRefreshShipment(sShipmentID, iButton, m_oShipment.TotalWindowCount, 0, -1, -1);
 			}
 		}
 		#endregion
@@ -2263,7 +2265,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 			WorkOrderGroupList alWorkOrderGroups = GetSelectedWOGroups();
 
 			int iButton = -1;
-			String sShipmentID = Guid.Empty.ToString();
+			int sShipmentID = 0;
 			for (int ngroup = 0; ngroup < alWorkOrderGroups.Count; ngroup++)
 			{
 				WorkOrderGroup oWOGroup = alWorkOrderGroups[ngroup];
@@ -2297,7 +2299,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 			}
 			if (OnRefreshShipment != null)
 			{
-				OnRefreshShipment(sShipmentID, iButton, m_oShipment.TotalWindowCount, string.Empty, -1, -1);
+				OnRefreshShipment(sShipmentID, iButton, m_oShipment.TotalWindowCount, 0, -1, -1);
 			}
 		}
 		#endregion
@@ -2331,7 +2333,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 			DialogResult iReturn = ZALDETIABox.Show("Do you want to load all quantity ?", "Warning", MessageBoxButtons.YesNo);
 			if (iReturn == DialogResult.Yes)
 			{
-				string sShipmentID = Guid.Empty.ToString();
+				int sShipmentID = 0;
 				int newButton = -1;
 				for (int ngroup = 0; ngroup < alWorkOrderGroups.Count; ngroup++)
 				{
@@ -2363,7 +2365,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 						}
 					}
 				}
-				if (sShipmentID != string.Empty)
+				if (sShipmentID != 0)
 				{
 					newButton = m_oDataAccess.UpdateShipmentStatus((SqlConnection)null, sShipmentID);
 				}
@@ -2372,9 +2374,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 				{
 					PopulateListView();
 				}
-				if (OnRefreshShipment != null && sShipmentID != string.Empty)
+				if (OnRefreshShipment != null && sShipmentID != 0)
 				{
-					OnRefreshShipment(sShipmentID, newButton, m_oShipment.TotalWindowCount, string.Empty, -1, -1);
+					OnRefreshShipment(sShipmentID, newButton, m_oShipment.TotalWindowCount, 0, -1, -1);
 				}
 			}
 		}
@@ -2426,7 +2428,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
 
 				int iButton = -1;
-				string sShipmentID = Guid.Empty.ToString();
+				int sShipmentID = 0;
 				for (int ngroup = 0; ngroup < alWorkOrderGroups.Count; ngroup++)
 				{
 					WorkOrderGroup oWOGroup = alWorkOrderGroups[ngroup];
@@ -2485,7 +2487,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 				}
 				if (OnRefreshShipment != null)
 				{
-					OnRefreshShipment(sShipmentID, iButton, m_oShipment.TotalWindowCount, string.Empty, -1, -1);
+					OnRefreshShipment(sShipmentID, iButton, m_oShipment.TotalWindowCount, 0, -1, -1);
 				}
 			}
 		}
@@ -2503,7 +2505,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     WorkOrderList oList = oWorkOrderGroup.WorkOrders;
                     if (oList == null || oList.Count == 0)
                     {
-                        oList = this.GetWorkOrdersByWorkOrderGroupID(oWorkOrderGroup.ID);
+                        oList = this.GetWorkOrdersByWorkOrderGroupID(oWorkOrderGroup.ID.ToString());
                     }
                     if (oList != null && oList.Count > 0)
                     {
@@ -2558,7 +2560,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     WorkOrder workOrder = new WorkOrder();
                     if (dr["WorkOrderID"] != DBNull.Value)
                     {
-                        workOrder.WorkOrderID = dr["WorkOrderID"].ToString();
+                        workOrder.WorkOrderID = Convert.ToInt32(dr["WorkOrderID"]);
                     }
                     if (dr["WorkOrderNumber"] != DBNull.Value)
                     {

@@ -20,6 +20,7 @@ using ZALDETIA.CommonLibrary.Scheduling;
 using ZALDETIA.Errorhandler;
 using MultiSite;
 using ZALDETIA.SchedulerNET.ShippingRevised.Properties;
+using ReportChooser = ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.ReportChooser;
 using ActiveReport = ZALDETIA.CommonLibrary.ActiveReport;
 
 namespace ZALDETIA.SchedulerNET.ShippingRevised
@@ -89,10 +90,10 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         }       
 		private BaseDataAccess m_oDataAccess = null;
         private SchedulerConfiguration m_oConfig = null;       
-        private ZALDETIA.CommonLibrary.Scheduling.ShipmentList m_alShipments = null;
+        private ShipmentList m_alShipments = null;
         private ShipmentView m_eCurrentView;
         private PlannedShipmentView m_ePlannedShipmentView;
-        private ZALDETIA.CommonLibrary.Scheduling.ShipmentList m_oShipmentListToPrint = null;
+        private ShipmentList m_oShipmentListToPrint = null;
         private Size m_SizeListShipment ;
 		string m_sSelectedShippingBranchID;
 		public bool m_ChangeData = false;
@@ -282,7 +283,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             this.btnPrint.Enabled = m_isPrintDisabled;
 		}
 
-        private void OnRefreshRemovedWorkOrderGroup(ZALDETIA.CommonLibrary.Scheduling.WorkOrderGroupList oWorkOrderGroupList, string ShipmentID)
+        private void OnRefreshRemovedWorkOrderGroup(ZALDETIA.CommonLibrary.Scheduling.WorkOrderGroupList oWorkOrderGroupList, int ShipmentID)
         {
             if (m_RefreshRemovedWorkOrderGroup != null)
             {
@@ -296,7 +297,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         /// its group, so a group of 3 orders is passed 3 times. Nothing happens when the ID is not
         /// in the grid.
         /// </summary>
-        private void OnRefreshListShip(ZALDETIA.CommonLibrary.Scheduling.WorkOrderGroupList oWorkOrderGroupList, string ShipmentID)
+        private void OnRefreshListShip(ZALDETIA.CommonLibrary.Scheduling.WorkOrderGroupList oWorkOrderGroupList, int ShipmentID)
         {
             bool isExist = false;
             Shipment tempShipIndataGrid = null;
@@ -331,7 +332,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         /// replaces its entry in m_alShipments and its row. When the ID is absent, no row is
         /// selected and nothing reloads.
         /// </summary>
-        private void RefreshShipment(string ShipmentID)
+        private void RefreshShipment(int ShipmentID)
         {
             Shipment tempShipIndataGrid = null;
             foreach (DataGridViewRow item in dgvShipments.Rows)
@@ -376,7 +377,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             
         }
 
-        private void OnRefreshShipment(string ShipmentID, int eShipmentStatus, int WindowCount, string ShipmentID1, int eShipmentStatus1, int WindowCount1)
+        private void OnRefreshShipment(int ShipmentID, int eShipmentStatus, int WindowCount, int ShipmentID1, int eShipmentStatus1, int WindowCount1)
         {
             RefreshShipment(ShipmentID);
         }
@@ -428,11 +429,11 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         /// of a move, then rebuilds the grid. A status of -1 means skip that shipment. A shipment
         /// the database no longer returns keeps its old list entry.
         /// </summary>
-        private void PopulateShipments(string ShipmentID, int eShipmentStatus, int WindowCount, string ShipmentID1, int eShipmentStatus1, int WindowCount1)
+        private void PopulateShipments(int ShipmentID, int eShipmentStatus, int WindowCount, int ShipmentID1, int eShipmentStatus1, int WindowCount1)
         {
             if (eShipmentStatus != -1)
             {
-                if (ShipmentID != Guid.Empty.ToString())
+                if (ShipmentID != 0)
                 {
                     for (int i = 0; i < m_alShipments.Count; i++)
                     {
@@ -450,7 +451,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 }
             }
 
-            if (eShipmentStatus1 != -1 && ShipmentID1 != String.Empty)
+            if (eShipmentStatus1 != -1 && ShipmentID1 != 0)
             {
                 for (int i = 0; i < m_alShipments.Count; i++)
                 {
@@ -695,7 +696,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 		/// </summary>
 		private void NewShipment()
 		{
-            Shipment oShipment = new Shipment(m_oConfig.UseFENMEROSchema);
+            Shipment oShipment = new Shipment();
             oShipment.ShipmentNumber = m_oDataAccess.GetNextShipmentNumber();
             oShipment.CreationDate = System.DateTime.Now;
             AddEditShipment frm = new AddEditShipment();
@@ -755,7 +756,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     }
 
 
-					Shipment newShipment = oShipment.CloneMe(m_oConfig.UseFENMEROSchema);
+					Shipment newShipment = oShipment.CloneMe();
 					AddEditShipment frm = new AddEditShipment();
 					frm.Initialize(m_clsAppObject, m_oDataAccess, m_oConfig, newShipment, true);
 					frm.ShowDialog(this);
@@ -807,7 +808,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
                 WorkOrderGroupList tempWOList = new WorkOrderGroupList();
                 iShipStatus = (int)oShipment.Status;
-                sShipId = oShipment.ID;
+                sShipId = oShipment.ID.ToString();
                 sShipNumAndName = oShipment.ShipmentNumber + " - " + oShipment.Name;
                 foreach (WorkOrderGroup workOrderGroup in oShipment.WorkOrderGroups)
                 {
@@ -827,7 +828,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         // MoveTo fills StatusMove and ShipmentID from the user's choice. Only
                         // those two outcomes touch the groups. Any other value deletes the
                         // shipment without moving them.
-                        tempWOList.MoveTo(frm.StatusWorkOrders, frm.ShipmentID);
+                        tempWOList.MoveTo(frm.StatusWorkOrders, Convert.ToInt32(frm.ShipmentID));
 
                         if (tempWOList.StatusMove == 1)
                         {
@@ -898,7 +899,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             }
 		}
 
-        private bool CheckStatusActionAllShipment(String ShipmentID)
+        private bool CheckStatusActionAllShipment(int ShipmentID)
         {
             bool returnValue = false;
             for (int i = 0; i < m_alShipments.Count; i++)
@@ -985,7 +986,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                                         string dealerSiteID = m_oDataAccess.GetMultiSiteMachineIDByBranchID(tmpShipment.ReceivingBranchID);
                                         if (m_sSourceMachineID != dealerSiteID)
                                         {
-                                            MultiSiteSyncShipment(tmpShipment.ID, m_sSourceMachineID, dealerSiteID);
+                                            MultiSiteSyncShipment(tmpShipment.ID.ToString(), m_sSourceMachineID, dealerSiteID);
                                         }
                                     }
                                     dgvShipments.SelectedRows[0].Tag = tmpShipment;
@@ -1287,7 +1288,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             }
 		}
 
-        private void PrintPackingSlipAll(ZALDETIA.CommonLibrary.Scheduling.ShipmentList oShipmentList)
+        private void PrintPackingSlipAll(ShipmentList oShipmentList)
 		{
             Cursor = Cursors.WaitCursor;
 
@@ -1347,20 +1348,20 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         {
             string path = System.Reflection.Assembly.GetAssembly(typeof(AdvancedShippingControl)).Location;
 
-            string filePath = path.Substring(0, path.LastIndexOf("\\")) + "\\" + Guid.NewGuid().ToString() + ".xml";
+            string filePath = System.IO.Path.GetDirectoryName(path) + "\\" + Guid.NewGuid().ToString() + ".xml";
 
             try
             {
                 switch (Type)
                 {
                     case (int)SchedulerActiveReportTypes.ShippingManifest:
-                        GenerateShippingManifestXmlAll(filePath, m_oShipmentListToPrint, oIActiveReport.ViewID, Type);
+                        GenerateShippingManifestXmlAll(filePath, m_oShipmentListToPrint, oIActiveReport.ViewID.ToString(), Type);
                         break;
                     case (int)SchedulerActiveReportTypes.ExceptionReport:
-                        GenerateExceptionReportXml(filePath, m_oShipmentListToPrint, oIActiveReport.ViewID, Type);
+                        GenerateExceptionReportXml(filePath, m_oShipmentListToPrint, oIActiveReport.ViewID.ToString(), Type);
                         break;
                     case (int)SchedulerActiveReportTypes.PackingSlip:
-                        m_oPaperWork.GeneratePackingSlip(m_oShipmentListToPrint, filePath, oIActiveReport.ViewID, Paperwork.PaperWorkLocation.Top, Type);
+                        m_oPaperWork.GeneratePackingSlip(m_oShipmentListToPrint, filePath, oIActiveReport.ViewID.ToString(), Paperwork.PaperWorkLocation.Top, Type);
                         break;
                 }
             }
@@ -1405,7 +1406,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             return workOrders;
         }
         
-        private void GenerateShippingManifestXmlAll(string Path, ZALDETIA.CommonLibrary.Scheduling.ShipmentList oShipmentList, string ViewID)
+        private void GenerateShippingManifestXmlAll(string Path, ShipmentList oShipmentList, string ViewID)
         {
             GenerateShippingManifestXmlAll(Path, oShipmentList, ViewID, 0);
         }
@@ -1418,7 +1419,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         /// ones. iNumberOfDefaultFields marks where they start, so GenerateWorkOrder can write only
         /// the extra fields after the standard elements.
         /// </summary>
-        private void GenerateShippingManifestXmlAll(string Path, ZALDETIA.CommonLibrary.Scheduling.ShipmentList oShipmentList, string ViewID, int Type)
+        private void GenerateShippingManifestXmlAll(string Path, ShipmentList oShipmentList, string ViewID, int Type)
         {
             int iNumberOfDefaultFields = 0;
             IView oViewPackingSlip = null;
@@ -1615,7 +1616,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         /// in('a','b'). The final Substring drops the trailing comma. With no groups at all it
         /// drops the "(" instead, giving "WorkOrderGroupID in)".
         /// </summary>
-        private string GetWorkOrderGroupsFromShipment(ArrayList oShipmentList, ref ArrayList oWorkOrderGroupIDs)
+        private string GetWorkOrderGroupsFromShipment(ShipmentList oShipmentList, ref ArrayList oWorkOrderGroupIDs)
         {
             string sFilter = "WorkOrderGroupID in(";
             oWorkOrderGroupIDs = new ArrayList();
@@ -1633,7 +1634,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             return sFilter;
         }
 
-        private void GenerateExceptionReportXml(string Path, ZALDETIA.CommonLibrary.Scheduling.ShipmentList oShipmentList, string ViewID)
+        private void GenerateExceptionReportXml(string Path, ShipmentList oShipmentList, string ViewID)
         {
             GenerateExceptionReportXml(Path, oShipmentList, ViewID, 0);
         }
@@ -1644,7 +1645,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         /// the report. Those counts are cleared at the end, so a later run starts from 0 instead of
         /// adding to the last one.
         /// </summary>
-        private void GenerateExceptionReportXml(string Path, ZALDETIA.CommonLibrary.Scheduling.ShipmentList oShipmentList, string ViewID, int Type)
+        private void GenerateExceptionReportXml(string Path, ShipmentList oShipmentList, string ViewID, int Type)
         {
             int iNumberOfDefaultFields = 0;
             IView oViewPackingSlip = null;
@@ -1952,7 +1953,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 // Field names become element names, so spaces and punctuation are stripped first.
                 // XmlTextWriter would reject them in a name.
                 myXmlTextWriter.WriteStartElement(EscapeXMLStartElement(oField.Name.Trim()));
-                myXmlTextWriter.WriteString(oValue.Value);
+                myXmlTextWriter.WriteString(Convert.ToString(oValue.Value));
                 myXmlTextWriter.WriteEndElement();
             }
 		}
@@ -2098,7 +2099,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 DataTable receivingBranch = null;
                 // A receiving branch is looked up only when it has a real ID, that is, not the
                 // empty GUID and not "0". Otherwise the order's own ship-to address is used.
-                if (shipment.ReceivingBranchID != Guid.Empty.ToString() & shipment.ReceivingBranchID != "0")
+                if (shipment.ReceivingBranchID != 0)
                 {
                     receivingBranch = m_oDataAccess.GetBranch(shipment.ReceivingBranchID);
                 }
@@ -3053,11 +3054,11 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                                 // Send Ship Date Communication
                                 if (oSelectedShipment.ShipDate != DateTime.MinValue && m_oConfig.SendShipDateCommunication)
                                 {
-                                    WorkOrderList affectedWorkOrders = m_oDataAccess.GetWorkOrdersWithChangedShipDate(workOrders, oSelectedShipment.ShipDate, ShipDateCheckTypes.SmartShipment);
+                                    WorkOrderList affectedWorkOrders = m_oDataAccess.GetWorkOrdersWithChangedShipDate(workOrders, oSelectedShipment.ShipDate, (int)ShipDateCheckTypes.SmartShipment);
                                     if (affectedWorkOrders.Count > 0)
                                     {
                                         //To add Communication Note we need to show another form to get the note.
-                                        ZALDETIA.SchedulerNET.ShippingRevised.FormChangeShipDate frm = new FormChangeShipDate(true);//true: CommNoteOnly
+                                        ZALDETIA.SchedulerNET.FormChangeShipDate frm = new FormChangeShipDate(true);//true: CommNoteOnly
                                         frm.HideDateTimePicker();
                                         frm.FormTitle = "Add Communication Note";
                                         if (frm.ShowDialog(this) == DialogResult.OK)
@@ -3095,7 +3096,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                                 }
                                 catch (LockViolationException ex)
                                 {
-                                    ZALDETIA.CommonLibrary.ExceptionHandler.ShowException(ex);
+                                    ZALDETIA.SchedulerNET.ExceptionHandler.ShowException(ex);
                                 }
                             }
                             RefreshShipment(oSelectedShipment.ID);
@@ -3147,14 +3148,14 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         // the source row's shipment only when the first group holds work orders.
                         // The back-order reasons below are recorded against this ID.
                         int orderNumber = 0;
-                        string otherShipmentID = Guid.Empty.ToString();
+                        int otherShipmentID = 0;
                         if(!m_oConfig.UseFENMEROSchema)
                         {
-                            otherShipmentID = Guid.Empty.ToString();
+                            otherShipmentID = 0;
                         }
                         else
                         {
-                            otherShipmentID = "0";
+                            otherShipmentID = 0;
                         }
                         
                         if (workOrderGroups.Count > 0)
@@ -3269,11 +3270,11 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                                 {
                                     affectedWorkOrders.AddRange(group.WorkOrders);
                                 }
-                                WorkOrderList finalListOfAffectedWorkOrders = m_oDataAccess.GetWorkOrdersWithChangedShipDate(affectedWorkOrders, oSelectedShipment.ShipDate, ShipDateCheckTypes.SmartShipment);
+                                WorkOrderList finalListOfAffectedWorkOrders = m_oDataAccess.GetWorkOrdersWithChangedShipDate(affectedWorkOrders, oSelectedShipment.ShipDate, (int)ShipDateCheckTypes.SmartShipment);
                                 if (finalListOfAffectedWorkOrders.Count > 0)
                                 {
                                     //To add Communication Note we need to show another form to get the note.
-                                    ZALDETIA.SchedulerNET.ShippingRevised.FormChangeShipDate frm = new FormChangeShipDate(true);//true: CommNoteOnly
+                                    ZALDETIA.SchedulerNET.FormChangeShipDate frm = new FormChangeShipDate(true);//true: CommNoteOnly
                                     frm.HideDateTimePicker();
                                     frm.FormTitle = "Add Communication Note";
                                     if (frm.ShowDialog(this) == DialogResult.OK)
@@ -3549,7 +3550,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         private string CreateShipDateCommunicationXML(Guid QuoteID)
         {
             string path = System.Reflection.Assembly.GetAssembly(typeof(AdvancedShippingControl)).Location;
-            string filePath = path.Substring(0, path.LastIndexOf("\\")) + "\\" + Guid.NewGuid().ToString() + ".xml";
+            string filePath = System.IO.Path.GetDirectoryName(path) + "\\" + Guid.NewGuid().ToString() + ".xml";
             XmlTextWriter myXmlTextWriter = new XmlTextWriter(filePath, null);
             myXmlTextWriter.WriteRaw(m_oDataAccess.GetShipDateCommunicationXML(QuoteID, false));
             myXmlTextWriter.Flush();
@@ -4176,7 +4177,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 		}
 		#endregion
 
-        private void OnPrintExceptionReport(ZALDETIA.CommonLibrary.Scheduling.Shipment shipment)
+        private void OnPrintExceptionReport(Shipment shipment)
         {
             PrintExceptionReport(shipment);
         }
@@ -4194,7 +4195,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 }
                 catch (LockViolationException ex)
                 {
-                    ZALDETIA.CommonLibrary.ExceptionHandler.ShowException(ex);
+                    ZALDETIA.SchedulerNET.ExceptionHandler.ShowException(ex);
                 }
             }
         }
@@ -4312,7 +4313,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 outputConnection = new SqlConnection(m_oConfig.FENMEROConnectionString);
                 outputConnection.Open();
                 SyncQueueProcessing.SyncDataOutgoing(sSourceMachineID, sTargetMachineID, "Shipments", "ShipmentID",
-                                                                 sShipmentID, outputConnection, LockOptions.Record);
+                                                                 sShipmentID, outputConnection, LockOptions.Lock);
             }
             catch (Exception ex)
             {

@@ -23,6 +23,8 @@ using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Scheduling;
 using DorroTo.GroupGrid;
 using ZALDETIA.SchedulerNET.ToUser;
+using ReportChooser = ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.ReportChooser;
+using CompleteTrackingForm = ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised.CompleteTrackingForm;
 #endregion
 
 namespace ZALDETIA.SchedulerNET.ShippingRevised
@@ -100,7 +102,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         WorkOrderList m_oSelectedWorkOrderList;
 
         private BaseDataAccess m_oDataAccess;
-        private ZALDETIA.SchedulerConfiguration m_oConfig;
+        private SchedulerConfiguration m_oConfig;
         private WorkOrderList m_alWorkOrders;
         private ShipmentList m_oShipmentList;
         private int m_iColumn;
@@ -159,7 +161,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         {
             InitializeComponent();
             string dllPath = typeof (AdvancedShippingControl).Assembly.Location;
-            m_sPreferenceFile = dllPath.Substring(0, dllPath.LastIndexOf("\\")) + "\\" + PREFERENCE_FILE_NAME;
+            m_sPreferenceFile = System.IO.Path.GetDirectoryName(dllPath) + "\\" + PREFERENCE_FILE_NAME;
             m_alWorkOrders = new WorkOrderList();
         }
 
@@ -206,7 +208,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
         #region Initialize
 
-        public void Initialize(clsApplicationObject ClsAppObject, BaseDataAccess dataAccess, ZALDETIA.SchedulerConfiguration config)
+        public void Initialize(clsApplicationObject ClsAppObject, BaseDataAccess dataAccess, SchedulerConfiguration config)
         {
             Initialize(ClsAppObject, dataAccess, config, false);    
         }
@@ -215,7 +217,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         /// m_oView.Name. If no view was loaded, a default view is built by schema and dealer
         /// setting.
         /// </summary>
-        public void Initialize(clsApplicationObject ClsAppObject, BaseDataAccess dataAccess, ZALDETIA.SchedulerConfiguration config, Boolean HideContextMenuStrip )
+        public void Initialize(clsApplicationObject ClsAppObject, BaseDataAccess dataAccess, SchedulerConfiguration config, Boolean HideContextMenuStrip )
         {
             m_oViewAdapter = new ShippingViewGridAdapter(this.groupGrid1);
             m_oViewAdapter.AutoGroup = true;
@@ -308,7 +310,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
                 }
                 string sShipmentName = "";
-                string sShipmentID = System.Guid.Empty.ToString();
+                string sShipmentID = "0";
                 int iStatus = 0;
 
 
@@ -320,7 +322,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 {
                     WorkOrderGroup oWOG = oldWOGroups[0];
                     iStatus = oWOG.ShipmentStatus;
-                    sShipmentID = oWOG.ShipmentID;
+                    sShipmentID = oWOG.ShipmentID.ToString();
                     sShipmentName = oWOG.ShipmentNumber.ToString() + " - " + oWOG.ShipmentName;
 
                     if (iStatus == 3)
@@ -355,7 +357,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     oldWOGroups.DragNDropSuccess = true;
                     oldWOGroups.DragNDropTo = this.Name;
 
-                    oldWOGroups.MoveTo(bStatus, sShipmentIDDialog);
+                    oldWOGroups.MoveTo(bStatus, Convert.ToInt32(sShipmentIDDialog));
 
                     // A back-order reason takes precedence. Confirmation is cancelled only when no
                     // reason was chosen and the confirmation process is on.
@@ -363,7 +365,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     {
                         foreach (WorkOrderGroup oWorkOrderGroup in oldWOGroups)
                         {
-                            m_oDataAccess.AddBackOrderReasonToWorkOrders(oWorkOrderGroup.WorkOrders, oFormAskStatus.BackOrderReasonID, oFormAskStatus.BackOrderComment, sShipmentID);
+                            m_oDataAccess.AddBackOrderReasonToWorkOrders(oWorkOrderGroup.WorkOrders, oFormAskStatus.BackOrderReasonID, oFormAskStatus.BackOrderComment, Convert.ToInt32(sShipmentID));
                         }
 
                     }
@@ -375,7 +377,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
                             foreach (WorkOrder oWorkOrder in oWorkOrderGroup.WorkOrders)
                             {
-                                lstWOIDs.Add(oWorkOrder.WorkOrderID);
+                                lstWOIDs.Add(oWorkOrder.WorkOrderID.ToString());
                                 m_oDataAccess.AddWorkOrdersHistory(oWorkOrder.WorkOrderID, "Work Order Confirmation Cancelled", "Work Order Confirmation Cancelled");
                             }
                             m_oDataAccess.UpdateWorkOrderConfirmations(lstWOIDs, false);
@@ -473,47 +475,47 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             StatusSearch oStatusSearch = null;
 
             oStatusSearch = new StatusSearch("All");
-            oStatusSearch.Status.Add(ScheduledStatus.Cancelled);
-            oStatusSearch.Status.Add(ScheduledStatus.InProduction);
-            oStatusSearch.Status.Add(ScheduledStatus.Invoiced);
-            oStatusSearch.Status.Add(ScheduledStatus.Manufactured);
-            oStatusSearch.Status.Add(ScheduledStatus.NotScheduled);
-            oStatusSearch.Status.Add(ScheduledStatus.Scheduled);
-            oStatusSearch.Status.Add(ScheduledStatus.Shipped);
-            oStatusSearch.Status.Add(ScheduledStatus.OrphanFactoryBuild);
-            oStatusSearch.Status.Add(ScheduledStatus.WaitingPart);
+            oStatusSearch.Status.Add((int)ScheduledStatus.Cancelled);
+            oStatusSearch.Status.Add((int)ScheduledStatus.InProduction);
+            oStatusSearch.Status.Add((int)ScheduledStatus.Invoiced);
+            oStatusSearch.Status.Add((int)ScheduledStatus.Manufactured);
+            oStatusSearch.Status.Add((int)ScheduledStatus.NotScheduled);
+            oStatusSearch.Status.Add((int)ScheduledStatus.Scheduled);
+            oStatusSearch.Status.Add((int)ScheduledStatus.Shipped);
+            oStatusSearch.Status.Add((int)ScheduledStatus.OrphanFactoryBuild);
+            oStatusSearch.Status.Add((int)ScheduledStatus.WaitingPart);
             oStatusSearches.Add(oStatusSearch);
 
             oStatusSearch = new StatusSearch("Not Scheduled");
-            oStatusSearch.Status.Add(ScheduledStatus.NotScheduled);
+            oStatusSearch.Status.Add((int)ScheduledStatus.NotScheduled);
             oStatusSearches.Add(oStatusSearch);
 
             oStatusSearch = new StatusSearch("Waiting For Parts");
-            oStatusSearch.Status.Add(ScheduledStatus.WaitingPart);
+            oStatusSearch.Status.Add((int)ScheduledStatus.WaitingPart);
             oStatusSearches.Add(oStatusSearch);
 
             oStatusSearch = new StatusSearch("Scheduled");
-            oStatusSearch.Status.Add(ScheduledStatus.Scheduled);
+            oStatusSearch.Status.Add((int)ScheduledStatus.Scheduled);
             oStatusSearches.Add(oStatusSearch);
 
             oStatusSearch = new StatusSearch("In Production");
-            oStatusSearch.Status.Add(ScheduledStatus.InProduction);
+            oStatusSearch.Status.Add((int)ScheduledStatus.InProduction);
             oStatusSearches.Add(oStatusSearch);
 
             oStatusSearch = new StatusSearch("Manufactured");
-            oStatusSearch.Status.Add(ScheduledStatus.Manufactured);
+            oStatusSearch.Status.Add((int)ScheduledStatus.Manufactured);
             oStatusSearches.Add(oStatusSearch);
 
             oStatusSearch = new StatusSearch("Shipped");
-            oStatusSearch.Status.Add(ScheduledStatus.Shipped);
+            oStatusSearch.Status.Add((int)ScheduledStatus.Shipped);
             oStatusSearches.Add(oStatusSearch);
 
             oStatusSearch = new StatusSearch("Invoiced");
-            oStatusSearch.Status.Add(ScheduledStatus.Invoiced);
+            oStatusSearch.Status.Add((int)ScheduledStatus.Invoiced);
             oStatusSearches.Add(oStatusSearch);
 
             oStatusSearch = new StatusSearch("Cancelled");
-            oStatusSearch.Status.Add(ScheduledStatus.Cancelled);
+            oStatusSearch.Status.Add((int)ScheduledStatus.Cancelled);
             oStatusSearches.Add(oStatusSearch);
 
 
@@ -635,19 +637,19 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 {
                     // An empty-Guid group ID means the work order belongs to no group or shipment
                     // yet.
-                    if (oWorkOrder.WorkOrderGroupID == System.Guid.Empty.ToString())
+                    if (oWorkOrder.WorkOrderGroupID == System.Guid.Empty)
                     {
                         oNewWOG.WorkOrders.Add(oWorkOrder);
                     }
                     else
                     {
-                        if (oWorkOrder.WorkOrderGroupID != System.Guid.Empty.ToString())
+                        if (oWorkOrder.WorkOrderGroupID != System.Guid.Empty)
                             sWOGroupsID += "'" + oWorkOrder.WorkOrderGroupID.ToString().Trim() + "',";
 
                         // Rows with an empty-Guid WorkOrderID are matched by line item instead.
                         // The ID lists end with a trailing comma, which each use strips with
                         // Substring. For example, "'a','b'," becomes "'a','b'".
-                        if (oWorkOrder.WorkOrderID == System.Guid.Empty.ToString())
+                        if (oWorkOrder.WorkOrderID == 0)
                             sLineItems += "'" +oWorkOrder.LineItemID.ToString().Trim() + "',";
                         else
                         {
@@ -808,7 +810,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
                 if (oNewWOG.WorkOrders.Count > 0)
                 {
-                    Shipment shipment = new Shipment(m_oConfig.UseFENMEROSchema);
+                    Shipment shipment = new Shipment();
                     shipment.WorkOrderGroups.Add(oNewWOG);
                     oShipmentList.Add(shipment);
                 }
@@ -853,7 +855,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                 ReportChooser rptChooser = new ReportChooser(lstReports);
                 rptChooser.PrintReports += new ReportChooser.OnPrintReportsHandler(viewReportingLogic.PrintReportsWithoutCreatingData);
 
-                rptChooser.ViewReportObject += new ZALDETIA.SchedulerNET.ReportingAR.ReportChooser.OnViewReportHandlerObject(viewReportingLogic.ViewReportWithoutCreatingData);
+                rptChooser.ViewReportObject += new ReportChooser.OnViewReportHandlerObject(viewReportingLogic.ViewReportWithoutCreatingData);
                 
                 if (rptChooser.ShowDialog(this) == System.Windows.Forms.DialogResult.OK
                     && viewReportingLogic.DialogResult == System.Windows.Forms.DialogResult.OK || viewReportingLogic.PrintClicked)
@@ -864,9 +866,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     string sWoGroups = " WOWOG.WorkOrderGroupID IN (";
                     foreach (WorkOrder oWorkOrder in m_oSelectedWorkOrderList)
                     {
-                        if (!lstWOGroup.Contains(oWorkOrder.WorkOrderGroupID))
+                        if (!lstWOGroup.Contains(oWorkOrder.WorkOrderGroupID.ToString()))
                         {
-                            lstWOGroup.Add(oWorkOrder.WorkOrderGroupID);
+                            lstWOGroup.Add(oWorkOrder.WorkOrderGroupID.ToString());
                             sWoGroups += "'" + oWorkOrder.WorkOrderGroupID.ToString() + "',";
                         }
                     }
@@ -895,8 +897,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
         private string GetPathFile(int Type, ZALDETIA.CommonLibrary.IActiveReport oIActiveReport)
         {
             string dllPath = typeof(BaseShippingControl).Assembly.Location;
-            string sPathFileXML = dllPath.Substring(0, dllPath.LastIndexOf("\\")) + "\\" + Guid.NewGuid().ToString() + ".xml";
-            m_oPaperWork.GeneratePackingSlip(m_oShipmentList, sPathFileXML, oIActiveReport.ViewID, Paperwork.PaperWorkLocation.Bottom, m_oSelectedWorkOrderList, this.baseSearchControl1.Filters, this.baseSearchControl1.CurrentStatus, this.ExistWorkOrders);
+            string sPathFileXML = System.IO.Path.GetDirectoryName(dllPath) + "\\" + Guid.NewGuid().ToString() + ".xml";
+            m_oPaperWork.GeneratePackingSlip(m_oShipmentList, sPathFileXML, oIActiveReport.ViewID.ToString(), Paperwork.PaperWorkLocation.Bottom, m_oSelectedWorkOrderList, this.baseSearchControl1.Filters, this.baseSearchControl1.CurrentStatus, this.ExistWorkOrders);
             return sPathFileXML;
         }
 
@@ -2031,9 +2033,8 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             if (oForm.ShowDialog() == DialogResult.OK)
             {
                 WorkOrderList oSelectedWO = m_oViewAdapter.GetSelectedWorkOrders();
-                // The shipment ID is "0" under the FENMERO schema and an empty Guid otherwise.
-                m_oDataAccess.AddBackOrderReasonToWorkOrders(oSelectedWO, oForm.BackOrderReasonID, oForm.BackOrderComment,
-                                                                        ((m_oConfig.UseFENMEROSchema) ? "0" : System.Guid.Empty.ToString()));
+                // The shipment ID is 0: the reason is recorded on no shipment.
+                m_oDataAccess.AddBackOrderReasonToWorkOrders(oSelectedWO, oForm.BackOrderReasonID, oForm.BackOrderComment, 0);
             }
 
             oForm.Dispose();
@@ -2247,11 +2248,11 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             }
             if (oReader["WorkOrderID"] != DBNull.Value)
             {
-                oWorkOrder.WorkOrderID = oReader["WorkOrderID"].ToString();
+                oWorkOrder.WorkOrderID = Convert.ToInt32(oReader["WorkOrderID"]);
             }
             if (oReader["WorkOrderGroupID"] != DBNull.Value)
             {
-                oWorkOrder.WorkOrderGroupID = oReader["WorkOrderGroupID"].ToString();
+                oWorkOrder.WorkOrderGroupID = new Guid(oReader["WorkOrderGroupID"].ToString());
             }
             if (oReader["ClientID"] != DBNull.Value)
             {
@@ -2327,7 +2328,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             }
             if (oReader["WOShippingMethodID"] != DBNull.Value)
             {
-                oWorkOrder.ShippingMethod2ID = oReader["WOShippingMethodID"].ToString();
+                oWorkOrder.ShippingMethod2ID = new Guid(oReader["WOShippingMethodID"].ToString());
             }
             if (oReader["WOShippingZoneID"] != DBNull.Value)
             {

@@ -59,9 +59,9 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
 
 		private bool m_ChangeData;
-		private ZALDETIA.DataAccess.BaseDataAccess m_oDataAccess = null;
+		private BaseDataAccess m_oDataAccess = null;
         private ZALDETIA.View.IView m_oCurrentView;
-		private ZALDETIA.DataAccess.SchedulerConfiguration m_oConfig = null;
+		private SchedulerConfiguration m_oConfig = null;
 
 		public MainShippingControl()
 		{
@@ -215,7 +215,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 			}
 		}
 
-		private void OnRefreshRemovedWorkOrderGroup(ZALDETIA.CommonLibrary.Scheduling.WorkOrderGroupList oWorkOrderGroupList, string ShipmentID)
+		private void OnRefreshRemovedWorkOrderGroup(ZALDETIA.CommonLibrary.Scheduling.WorkOrderGroupList oWorkOrderGroupList, int ShipmentID)
 		{
 			// Groups removed from a shipment go back into the work order list.
 			this.baseShippingControl1.AddWorkOrdersToListView(oWorkOrderGroupList);

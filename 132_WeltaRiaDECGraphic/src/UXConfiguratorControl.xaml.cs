@@ -529,7 +529,7 @@ namespace WeltaRia.DECGraphic
         private WeltaRia.BusinessLogic.AnswerTag _nomenclatureBrandIDFilterAnswer;
         /// <summary>The nomenclature attributes answered for the unit; cleared when its brand changes.</summary>
         private WeltaRia.Data.QAPairList m_oNomenclatureAttributes;
-        /// <summary>Set by a host that opens the subconfigurator for a subassembly unit.</summary>
+        /// <summary>Whether the unit is a subassembly's (the subconfigurator's comment sync reads it; nothing sets it yet).</summary>
         public bool IsSubAssemblyUnit { get; set; }
         /// <summary>
         /// Snapshots of earlier questions and answers, kept for comparison with the current

@@ -2142,7 +2142,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             this.groupGrid1DefaultCellStyle = new TenTec.Windows.iGridLib.iGCellStyle(true);
             this.groupGrid1DefaultColHdrStyle = new TenTec.Windows.iGridLib.iGColHdrStyle(true);
             this.groupGrid1RowTextColCellStyle = new TenTec.Windows.iGridLib.iGCellStyle(true);
-            this.grdViewGrid = new DorroTo.GroupGrid.GroupGridControl();
+            this.grdViewGrid = new DorroTo.GroupGrid.GroupGridControl("YOUR_GRID_LICENSE_KEY");
             this.ContextMenuStrip1.SuspendLayout();
             this.statusStripSchedule.SuspendLayout();
             this.toolStripContainer1.BottomToolStripPanel.SuspendLayout();

@@ -82,7 +82,6 @@ namespace ZALDETIA.PelneLor
 					// order, so the user can edit it again.
 					if (oe.forcesReset)
 					{
-						//if this quote is currently being processed, then we need to change its status so they can edit it again.  
 						if (quote.Status == QuoteStatus.Order_sold) 
 						{
 							resetQuoteToOpen = true;

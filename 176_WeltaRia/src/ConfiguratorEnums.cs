@@ -49,10 +49,11 @@ namespace WeltaRia
         Canceled = Cancel,
         SwitchConfigurator = SwitchConfigurators,
         SwitchConfiguratorType = 16,
-        ReturnComplete = 17,
-        Save = 18,
+        // A session that ended normally (the form's OK, a line saved) or that the user cancelled: the session's own codes.
+        ReturnComplete = CompletedNormally,
+        Save = CompletedNormally,
         Complete = 19,
-        OkButtonPressed = 20,
-        CancelButtonPressed = 21
+        OkButtonPressed = CompletedNormally,
+        CancelButtonPressed = UserCanceledSession
 }
 }

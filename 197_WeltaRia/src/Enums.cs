@@ -3119,11 +3119,12 @@ namespace WeltaRia
         Parts = 8,
         // Named by the configurator's screens (132).
         ViewCode = 9,
-        // Named by 059's window and door configurator (appended).
+        // Named by 059's window and door configurator: the window set with its XML standard, the window set with its
+        // second standard, and a normal code whose width is its number wide.
         WG = WindowGroup,
-        WIDTH = 10,
-        WINDOW = 11,
-        WS = 12
+        WIDTH = Normal,
+        WINDOW = Standard2,
+        WS = WindowsetXML
     }
 
     public enum RatingComparisonType

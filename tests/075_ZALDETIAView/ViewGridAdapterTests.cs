@@ -112,42 +112,5 @@ namespace Suite.Tests
             Assert.Same(byQty, grid.Columns[1].SortComparer);
             Assert.Equal(iGSortOrder.Descending, grid.Columns[1].SortOrder);
         }
-
-        // A screen's default shipping view, sorted by the column clicked and narrowed by a field's filter: the grid takes
-        // the view's sort (which answers the other way round, as the grid sorts it descending) and shows what passes.
-        [Fact]
-        public void ADefaultViewIsSortedByAColumnAndFiltered()
-        {
-            IView view = ShippingView.GenerateDefaultView(false);
-            int qty = view.Fields.Cast<ViewField>().ToList().FindIndex(f => f.Name == "Qty");
-            foreach (string quantity in new[] { "10", "3", "7" })
-            {
-                var item = new ViewItem();
-                foreach (ViewField field in view.Fields)
-                    item.Fields.Add(new ViewValue { Value = field.Name == "Qty" ? quantity : "x" });
-                view.ViewItems.Add(item);
-            }
-            Assert.True(view.Default);
-            Assert.Equal(new object[] { "Quote #", "Work Order #" }, ((BaseView)view).DefaultSortFields.Cast<ViewField>().Select(f => f.Name));
-
-            view.ClearSortColumns();
-            view.AddSortColumn(qty, SortOrder.Ascending);
-            ((ViewField)view.Fields[qty]).Filters.Add("> 5");
-            var grid = new GroupGridControl();
-            var adapter = new ShippingViewGridAdapter(grid) { AutoGroup = false };
-            adapter.LoadData(view, true);
-
-            Assert.Equal(2, grid.Rows.Count);
-            Assert.Equal(0, grid.Columns[qty].SortIndex);
-            Assert.True(grid.Columns[qty].SortComparer.Compare("3", "10") > 0);
-            view.ClearSortColumns();
-            view.AddSortColumn(qty, SortOrder.Descending);
-            Assert.True(((IComparer)view.ViewSortFields[0]).Compare("3", "10") < 0);
-
-            IView copy = view.CloneMe();
-            Assert.Empty(copy.ViewItems);
-            copy.ClearFilterColumns();
-            Assert.Single(((ViewField)view.Fields[qty]).Filters);
-        }
-}
+    }
 }

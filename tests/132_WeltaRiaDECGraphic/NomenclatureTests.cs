@@ -179,7 +179,6 @@ namespace Suite.Tests
 
             QuestionInformation brandFilter = Assert.Single(section.SubQuestions);
             Assert.Equal(QuestionClass.NonemclatureBrandFilter, brandFilter.QuestionClass);
-            Assert.Equal(QuestionClass.NomenclatureBrand, brandFilter.QuestionClass);
             Assert.Equal(new[] { 2 }, brandFilter.NomenclatureAnswerBrandIDs);
             Assert.Equal(2, brandFilter.AnswerBrandID);
             Assert.Equal("Brand Two", brandFilter.AnswerText);

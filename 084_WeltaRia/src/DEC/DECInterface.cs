@@ -23,10 +23,12 @@ namespace WeltaRia.DEC
         Accepted = Accept,
         Cancelled = Cancel,
         FormAccepted = 6,
-        MultiLineEdit = 7,
-        MultiLineNew = 8,
+        // The DEC screens' "accept and new" and "accept and copy" (the next line made new or from a copy), and their
+        // switch to another configurator by a quick code.
+        MultiLineEdit = AcceptCopy,
+        MultiLineNew = AcceptNew,
         OK = 9,
-        QuickCodeQuote = 10
+        QuickCodeQuote = SwitchConfigurator
     }
 
     public interface IDecInterface

@@ -20,7 +20,8 @@ namespace ZALDETIA.CommonLibrary
         EngineeringRssReviewNotRequired = 6,
         Full = 7,
         NoConfiguration = 8,
-        Normal = 9,
+        // A line configured without a screen, complete as one configured normally.
+        Normal = CompletedNormally,
         SelectAll = 10,
         Locked = 11
     }

@@ -125,8 +125,7 @@ namespace WeltaRia.DECGraphic.Steps
                 butFinish.IsEnabled = false;
             }
 
-            // IsClearingAnswers is passed as false and the real read-only flag goes separately as
-            // _configInfo.ReadOnly, so the helper receives both values.
+            // The button is set up as not clearing answers; the read-only flag goes separately as _configInfo.ReadOnly.
             ConfigurationHelper.SetupClearAnswersButton(new ClearAnswersButtonSetupParams(
                 IsClearingAnswers: false, IsSubconfigurator, isInitializingConfiguration: true,
                 Context, _configInfo.ReadOnly, _configInfo.UsingProductList), buttonClearAnswers);
