@@ -27,7 +27,8 @@ namespace WeltaRia.BusinessLogic
         // Named by 132's steps configurator (appended).
         CopyWindowAndMull = TryCopyWindowAndSingleMull,
         Clear = 10,
-        CopyWindowSetAndMull = 11,
+        // The steps screen's name for copying the chosen window set and mulling it side by side, which the UX screen calls TrySideBySideStacking.
+        CopyWindowSetAndMull = TrySideBySideStacking,
         GroupAll = 12,
         GroupSelected = 13,
         MonsterMull = 14,

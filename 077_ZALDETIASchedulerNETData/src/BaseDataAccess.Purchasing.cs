@@ -204,11 +204,12 @@ namespace ZALDETIA.SchedulerNET
             return table.Rows.Count > 0 ? Convert.ToInt32(table.Rows[0]["BranchID"]) : 0;
         }
 
-        /// <summary>The parent branches the user works for (one table, column BranchID).</summary>
-        public DataSet GetUserParentBranches(Guid userID)
+        /// <summary>The parent branches the user works for (one table, columns BranchID and Name).</summary>
+        public virtual DataSet GetUserParentBranches(Guid userID)
         {
             DataSet result = new DataSet();
-            result.Tables.Add(Query("SELECT BranchID FROM dbo.UsersToParentBranches WHERE UserID = @UserID", "@UserID", userID));
+            result.Tables.Add(Query("SELECT UPB.BranchID, B.Name FROM dbo.UsersToParentBranches UPB " +
+                "INNER JOIN dbo.Branches B ON B.BranchID = UPB.BranchID WHERE UPB.UserID = @UserID", "@UserID", userID));
             return result;
         }
 

@@ -16,21 +16,20 @@ namespace WeltaRia.DECGraphic {
 
         /// <summary>
         /// Chooses the converter kind from the object the extension is set on. A Binding gets a
-        /// single-value converter, while MultiBinding and the other bindings get a multi-value one.
-        /// Anything else gets null. The provider must supply IProvideValueTarget. Only the forward
-        /// expression is used: the lambda converters convert one way.
+        /// single-value converter, while MultiBinding and BindingExtension get a multi-value one.
+        /// Anything else gets null. The provider must supply IProvideValueTarget.
         /// </summary>
         public override object ProvideValue(IServiceProvider isp) {
             IProvideValueTarget target = Generic.GetService<IProvideValueTarget>(isp);
             IXamlTypeResolver resolver = Generic.GetService<IXamlTypeResolver>(isp);
             if (target.TargetObject is System.Windows.Data.Binding) {
-                return new LambdaValueConverter { Expression = Forward };
+                return new SingleConverter(Forward, Backward, resolver);
             }
             if (target.TargetObject is MultiBinding) {
-                return new LambdaMultiValueConverter { Expression = Forward };
+                return new MultiConverter(Forward, Backward, resolver);
             }
-            if (target.TargetObject is BindingBase) {
-                return new LambdaMultiValueConverter { Expression = Forward };
+            if (target.TargetObject is BindingExtension) {
+                return new MultiConverter(Forward, Backward, resolver);
             }
             return null;
         }

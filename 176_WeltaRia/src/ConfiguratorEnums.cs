@@ -52,7 +52,7 @@ namespace WeltaRia
         // A session that ended normally (the form's OK, a line saved) or that the user cancelled: the session's own codes.
         ReturnComplete = CompletedNormally,
         Save = CompletedNormally,
-        Complete = 19,
+        Complete = CompletedNormally,
         OkButtonPressed = CompletedNormally,
         CancelButtonPressed = UserCanceledSession
 }

@@ -3089,8 +3089,10 @@ namespace WeltaRia
         Message = 6460,
         RadioList = 6461,
         Selection = 6462,
-        eQTDimensionList = 6463,
-        eQTQuestionList = 6464,
+        // 059's names for the two list (multiple-choice) types: numeric answers, which a dimension
+        // with a list of sizes has (Window.CustomToStandard), and text answers.
+        eQTDimensionList = MultiChoiceNumeric,
+        eQTQuestionList = MultiChoiceText,
         // Named by 073's unit test run: a single select whose answers show images, and a decimal number entry (appended).
         SingleSelectWithImage = 6465,
         NumericWithDecimals = DecimalQuestion
