@@ -22,14 +22,7 @@ namespace ZALDETIA.SchedulerNET
         private DataTable SchedulerQuery(string sql, params object[] nameValues)
         {
             using (SqlConnection conn = GetSchedulerConn())
-            using (SqlCommand cmd = new SqlCommand(sql, conn))
-            {
-                for (int i = 0; i < nameValues.Length; i += 2)
-                    cmd.Parameters.AddWithValue((string)nameValues[i], nameValues[i + 1] ?? DBNull.Value);
-                DataTable table = new DataTable();
-                new SqlDataAdapter(cmd).Fill(table);
-                return table;
-            }
+                return Fill(conn, sql, nameValues);
         }
 
         /// <summary>A work order's number and dates (plan ship, completed); an empty work order when there is none.</summary>
@@ -328,7 +321,7 @@ namespace ZALDETIA.SchedulerNET
         }
 
         /// <summary>The parameter list of an IN (...): one parameter a value, named prefix0, prefix1...</summary>
-        private static string InList(string prefix, IList values, List<object> nameValues)
+        private static string InList(string prefix, IList values, IList nameValues)
         {
             StringBuilder list = new StringBuilder();
             for (int i = 0; i < values.Count; i++)

@@ -212,7 +212,7 @@ namespace ZALDETIA.SchedulerNET
                 return;
             }
             ArrayList values = new ArrayList();
-            string groups = Parameters("@Group", workOrderGroupIDs, values);
+            string groups = InList("@Group", workOrderGroupIDs, values);
             FillOrders(view, Query("SELECT WO.*, WOWOG.WorkOrderGroupID FROM dbo.WorkOrders WO " +
                 "INNER JOIN dbo.WorkOrdersToWorkOrderGroups WOWOG ON WOWOG.WorkOrderID = WO.WorkOrderID WHERE WOWOG.WorkOrderGroupID IN (" + groups + ")" +
                 (type == 2 ? " AND EXISTS (SELECT 1 FROM dbo.AssemblySequence ASQ WHERE ASQ.WorkOrderGroupID = WOWOG.WorkOrderGroupID)" : string.Empty) +
@@ -235,27 +235,14 @@ namespace ZALDETIA.SchedulerNET
                     lineItemIDs.Add(new System.Guid(order.ItemID));
                 }
             }
-            string where = "(" + (workOrderIDs.Count > 0 ? "WO.WorkOrderID IN (" + Parameters("@WorkOrder", workOrderIDs, values) + ")" : "1 = 0") +
-                " OR " + (lineItemIDs.Count > 0 ? "WO.LineItemID IN (" + Parameters("@LineItem", lineItemIDs, values) + ")" : "1 = 0") + ")";
+            string where = "(" + (workOrderIDs.Count > 0 ? "WO.WorkOrderID IN (" + InList("@WorkOrder", workOrderIDs, values) + ")" : "1 = 0") +
+                " OR " + (lineItemIDs.Count > 0 ? "WO.LineItemID IN (" + InList("@LineItem", lineItemIDs, values) + ")" : "1 = 0") + ")";
             if (existWorkOrders != null && existWorkOrders.Count > 0)
             {
-                where += " AND WO.WorkOrderID NOT IN (" + Parameters("@Exist", existWorkOrders, values) + ")";
+                where += " AND WO.WorkOrderID NOT IN (" + InList("@Exist", existWorkOrders, values) + ")";
             }
             FillOrders(view, Query("SELECT WO.*, WOWOG.WorkOrderGroupID FROM dbo.WorkOrders WO " +
                 "LEFT OUTER JOIN dbo.WorkOrdersToWorkOrderGroups WOWOG ON WOWOG.WorkOrderID = WO.WorkOrderID WHERE " + where + " ORDER BY WO.WorkOrderNumber", values.ToArray()));
-        }
-
-        /// <summary>One parameter a value ("@Name0, @Name1, ..."), their names and values added to the list.</summary>
-        private static string Parameters(string name, ArrayList items, ArrayList values)
-        {
-            string[] names = new string[items.Count];
-            for (int i = 0; i < items.Count; i++)
-            {
-                names[i] = name + i;
-                values.Add(names[i]);
-                values.Add(items[i]);
-            }
-            return string.Join(", ", names);
         }
 
         private static void FillOrders(IView view, DataTable table)
@@ -474,7 +461,7 @@ namespace ZALDETIA.SchedulerNET
             foreach (string item in (quotedList ?? string.Empty).Split(','))
                 if (item.Trim().Trim('\'').Length > 0)
                     items.Add(item.Trim().Trim('\''));
-            return items.Count == 0 ? "NULL" : Parameters(name, items, values);
+            return InList(name, items, values);
         }
 
         /// <summary>A shipment with its groups (and their work orders when withWorkOrders); null when there is none.</summary>
@@ -488,7 +475,7 @@ namespace ZALDETIA.SchedulerNET
         public virtual ShipmentList GetShipments(ArrayList shipmentIDs, IView view, bool withWorkOrders)
         {
             ArrayList values = new ArrayList();
-            return shipmentIDs.Count == 0 ? new ShipmentList() : ReadShipments("S.ShipmentID IN (" + Parameters("@Shipment", shipmentIDs, values) + ")", withWorkOrders, values.ToArray());
+            return shipmentIDs.Count == 0 ? new ShipmentList() : ReadShipments("S.ShipmentID IN (" + InList("@Shipment", shipmentIDs, values) + ")", withWorkOrders, values.ToArray());
         }
 
         /// <summary>The shipments of the IDs, with their groups and the groups' work orders (a sign-off sheet lists them).</summary>
@@ -541,7 +528,7 @@ namespace ZALDETIA.SchedulerNET
             ArrayList values = new ArrayList(), status = new ArrayList();
             foreach (ShipmentStatus item in statuses)
                 status.Add((int)item);
-            string where = "(" + (status.Count == 0 ? "1 = 1" : "S.Status IN (" + Parameters("@Status", status, values) + ")") +
+            string where = "(" + (status.Count == 0 ? "1 = 1" : "S.Status IN (" + InList("@Status", status, values) + ")") +
                 (inTransit ? " OR S.InternalShipmentStatus = " + (int)InternalShipmentStatus.InTransit : string.Empty) + ")";
             int number;
             if (int.TryParse(shipmentNumber, out number))

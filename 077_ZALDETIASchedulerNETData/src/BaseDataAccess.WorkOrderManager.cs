@@ -31,18 +31,6 @@ namespace ZALDETIA.SchedulerNET
             }
         }
 
-        private DataTable WorkOrderQuery(string sql, params object[] nameValues)
-        {
-            using (SqlConnection conn = GetSchedulerConn())
-                return Fill(conn, sql, nameValues);
-        }
-
-        private void WorkOrderExecute(string sql, params object[] nameValues)
-        {
-            using (SqlConnection conn = GetSchedulerConn())
-                Execute(conn, sql, nameValues);
-        }
-
         private DataTable LineItemQuery(string sql, params object[] nameValues)
         {
             using (SqlConnection conn = new SqlConnection(SchedulerConfiguration.CenterpointConnectionString))
@@ -114,18 +102,18 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>Whether the line item's work order is flagged as split.</summary>
         public virtual bool IsWorkOrderSplit(string lineItemID)
         {
-            return WorkOrderQuery("SELECT 1 FROM WorkOrders WHERE CAST(LineItemID AS VARCHAR(50)) = @ID AND SplitFlag = 1", "@ID", lineItemID).Rows.Count > 0;
+            return SchedulerQuery("SELECT 1 FROM WorkOrders WHERE CAST(LineItemID AS VARCHAR(50)) = @ID AND SplitFlag = 1", "@ID", lineItemID).Rows.Count > 0;
         }
 
         /// <summary>Whether unit records of the line item are stored from an earlier split.</summary>
         public virtual bool IsWorkOrderSplitExist(string lineItemID)
         {
-            return WorkOrderQuery("SELECT 1 FROM SplitWorkOrders WHERE CAST(LineItemID AS VARCHAR(50)) = @ID", "@ID", lineItemID).Rows.Count > 0;
+            return SchedulerQuery("SELECT 1 FROM SplitWorkOrders WHERE CAST(LineItemID AS VARCHAR(50)) = @ID", "@ID", lineItemID).Rows.Count > 0;
         }
 
         public virtual void UpdateSplitFlag(string lineItemID, bool split)
         {
-            WorkOrderExecute("UPDATE WorkOrders SET SplitFlag = @Split WHERE CAST(LineItemID AS VARCHAR(50)) = @ID", "@Split", split, "@ID", lineItemID);
+            SchedulerExecute("UPDATE WorkOrders SET SplitFlag = @Split WHERE CAST(LineItemID AS VARCHAR(50)) = @ID", "@Split", split, "@ID", lineItemID);
         }
 
         public virtual void AddSplitWorkOrder(WorkOrder order)
@@ -174,7 +162,7 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>The tracking-only flag of the line item's own (unsplit) work order.</summary>
         public virtual void UpdateTrackingOnly2(string lineItemID, bool trackingOnly)
         {
-            WorkOrderExecute("UPDATE WorkOrders SET TrackingOnly = @TrackingOnly WHERE CAST(LineItemID AS VARCHAR(50)) = @ID AND ISNULL(WorkOrderIndex, 0) = 0",
+            SchedulerExecute("UPDATE WorkOrders SET TrackingOnly = @TrackingOnly WHERE CAST(LineItemID AS VARCHAR(50)) = @ID AND ISNULL(WorkOrderIndex, 0) = 0",
                 "@TrackingOnly", trackingOnly, "@ID", lineItemID);
         }
 
@@ -182,7 +170,7 @@ namespace ZALDETIA.SchedulerNET
         public virtual ArrayList GetWorkOrderIDs(string lineItemID)
         {
             ArrayList list = new ArrayList();
-            foreach (DataRow row in WorkOrderQuery("SELECT WorkOrderID, WorkOrderNumber, WorkOrderQty, WorkOrderIndex FROM SplitWorkOrders " +
+            foreach (DataRow row in SchedulerQuery("SELECT WorkOrderID, WorkOrderNumber, WorkOrderQty, WorkOrderIndex FROM SplitWorkOrders " +
                 "WHERE CAST(LineItemID AS VARCHAR(50)) = @ID ORDER BY WorkOrderIndex", "@ID", lineItemID).Rows)
             {
                 WorkOrderInfo info = new WorkOrderInfo();
@@ -199,7 +187,7 @@ namespace ZALDETIA.SchedulerNET
         public virtual WorkOrderList GetSplitWorkOrdersForTracking(string lineItemID)
         {
             WorkOrderList orders = new WorkOrderList();
-            foreach (DataRow row in WorkOrderQuery("SELECT " + WorkOrderColumns + " FROM WorkOrders WHERE CAST(LineItemID AS VARCHAR(50)) = @ID " +
+            foreach (DataRow row in SchedulerQuery("SELECT " + WorkOrderColumns + " FROM WorkOrders WHERE CAST(LineItemID AS VARCHAR(50)) = @ID " +
                 "AND WorkOrderIndex > 0 ORDER BY WorkOrderIndex", "@ID", lineItemID).Rows)
                 orders.Add(ReadWorkOrder(row));
             return orders;
@@ -283,14 +271,14 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>A work order's location and tracking number as entered (null leaves one as it is).</summary>
         public virtual void SetWorkOrderShippingDetails(WorkOrder order, string location, string trackingNumber)
         {
-            WorkOrderExecute("UPDATE WorkOrders SET Location = ISNULL(@Location, Location), TrackingNumber = ISNULL(@TrackingNumber, TrackingNumber) WHERE WorkOrderID = @ID",
+            SchedulerExecute("UPDATE WorkOrders SET Location = ISNULL(@Location, Location), TrackingNumber = ISNULL(@TrackingNumber, TrackingNumber) WHERE WorkOrderID = @ID",
                 "@Location", location, "@TrackingNumber", trackingNumber, "@ID", order.WorkOrderID);
         }
 
         public virtual ShippingMethod GetShippingMethod(Guid shippingMethodID)
         {
             ShippingMethod method = new ShippingMethod();
-            DataTable table = WorkOrderQuery("SELECT ShippingMethodID, Name, TrackingNumberType, TruckingMethodType FROM ShippingMethods WHERE ShippingMethodID = @ID",
+            DataTable table = SchedulerQuery("SELECT ShippingMethodID, Name, TrackingNumberType, TruckingMethodType FROM ShippingMethods WHERE ShippingMethodID = @ID",
                 "@ID", shippingMethodID);
             if (table.Rows.Count > 0)
             {
@@ -306,7 +294,7 @@ namespace ZALDETIA.SchedulerNET
         public virtual ArrayList GetAllShippingMethods()
         {
             ArrayList methods = new ArrayList();
-            foreach (DataRow row in WorkOrderQuery("SELECT ShippingMethodID FROM ShippingMethods ORDER BY Name").Rows)
+            foreach (DataRow row in SchedulerQuery("SELECT ShippingMethodID FROM ShippingMethods ORDER BY Name").Rows)
                 methods.Add(GetShippingMethod((Guid)row["ShippingMethodID"]));
             return methods;
         }
@@ -324,7 +312,7 @@ namespace ZALDETIA.SchedulerNET
             WorkOrderList changed = new WorkOrderList();
             foreach (WorkOrder order in orders)
             {
-                DataTable table = WorkOrderQuery("SELECT " + (actual == 1 ? "ShipDate" : "PlanShipDate") + " FROM WorkOrders WHERE WorkOrderID = @ID", "@ID", order.WorkOrderID);
+                DataTable table = SchedulerQuery("SELECT " + (actual == 1 ? "ShipDate" : "PlanShipDate") + " FROM WorkOrders WHERE WorkOrderID = @ID", "@ID", order.WorkOrderID);
                 if (table.Rows.Count > 0 && (table.Rows[0].IsNull(0) || ((DateTime)table.Rows[0][0]).Date != shipDate.Date))
                     changed.Add(order);
             }
@@ -369,7 +357,7 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>A date of the line item's own work order as a short date (0 plan ship, 1 load, 2 ship, 3 completed); empty when unset.</summary>
         public virtual string GetWorkOrderValue(string lineItemID, int value)
         {
-            DataTable table = WorkOrderQuery("SELECT PlanShipDate, LoadDate, ShipDate, DateCompleted FROM WorkOrders " +
+            DataTable table = SchedulerQuery("SELECT PlanShipDate, LoadDate, ShipDate, DateCompleted FROM WorkOrders " +
                 "WHERE CAST(LineItemID AS VARCHAR(50)) = @ID AND ISNULL(WorkOrderIndex, 0) = 0", "@ID", lineItemID);
             if (table.Rows.Count == 0 || table.Rows[0].IsNull(value))
                 return string.Empty;
@@ -379,14 +367,14 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>The name of the released production run the line item is on; "None" when it is on none.</summary>
         public virtual string GetReleasedProductionRunForLineItem(string lineItemID)
         {
-            DataTable table = WorkOrderQuery("SELECT TOP 1 PR.Name FROM ProductionRuns PR INNER JOIN ProductionRunItems PRI ON PRI.ProductionRunID = PR.ProductionRunID " +
+            DataTable table = SchedulerQuery("SELECT TOP 1 PR.Name FROM ProductionRuns PR INNER JOIN ProductionRunItems PRI ON PRI.ProductionRunID = PR.ProductionRunID " +
                 "INNER JOIN WorkOrders WO ON WO.WorkOrderID = PRI.WorkOrderID WHERE PR.Released = 1 AND CAST(WO.LineItemID AS VARCHAR(50)) = @ID", "@ID", lineItemID);
             return table.Rows.Count == 0 ? "None" : Convert.ToString(table.Rows[0][0]);
         }
 
         public virtual void RemoveWorkOrderFromProductionRunByName(WorkOrder order, string productionRunName)
         {
-            WorkOrderExecute("DELETE PRI FROM ProductionRunItems PRI INNER JOIN ProductionRuns PR ON PR.ProductionRunID = PRI.ProductionRunID " +
+            SchedulerExecute("DELETE PRI FROM ProductionRunItems PRI INNER JOIN ProductionRuns PR ON PR.ProductionRunID = PRI.ProductionRunID " +
                 "WHERE PR.Name = @Name AND PRI.WorkOrderID = @ID", "@Name", productionRunName, "@ID", order.WorkOrderID);
         }
 
@@ -394,7 +382,7 @@ namespace ZALDETIA.SchedulerNET
         public virtual PartList GetAllParts(string lineItemID, int workOrderID)
         {
             PartList parts = new PartList();
-            foreach (DataRow row in WorkOrderQuery("SELECT PartID, Code, Value FROM WorkOrderParts WHERE WorkOrderID = @ID AND CAST(LineItemID AS VARCHAR(50)) = @LineItemID",
+            foreach (DataRow row in SchedulerQuery("SELECT PartID, Code, Value FROM WorkOrderParts WHERE WorkOrderID = @ID AND CAST(LineItemID AS VARCHAR(50)) = @LineItemID",
                 "@ID", workOrderID, "@LineItemID", lineItemID).Rows)
             {
                 Part part = new Part();

@@ -9,10 +9,7 @@ namespace WeltaRia
         public FormSpecialOrderBOMMain(System.Drawing.Icon icon, string billOfMaterials, Guid lineItemID)
             : base(icon, billOfMaterials)
         {
-            LineItemID = lineItemID;
         }
-
-        public Guid LineItemID { get; private set; }
 
         public string BillOfMaterials
         {
