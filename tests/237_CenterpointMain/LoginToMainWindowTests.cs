@@ -11,10 +11,10 @@ namespace Suite.Tests
     {
         /// <summary>
         /// An installation as the README starts it: the built bin/ (programs, libraries, settings) copied to a new folder,
-        /// its site settings pointed at the sign-in stand-in on a free port of this machine, which knows one dealer with one
-        /// client and offers the reporting database.
+        /// its site settings and the Autoloader's pointed at the sign-in stand-in on a free port of this machine, which knows
+        /// one dealer with one client and offers the reporting database.
         /// </summary>
-        private static string MakeInstallation(out Process server, out string address)
+        private static string MakeInstallation(out Process server)
         {
             string built = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(typeof(LoginToMainWindowTests).Assembly.Location), "..", "..", "bin"));
             string folder = Path.Combine(Path.GetTempPath(), "seldavex-" + Guid.NewGuid().ToString("N"));
@@ -36,31 +36,17 @@ namespace Suite.Tests
                 "<maxmarkupamt>0</maxmarkupamt><clientsecurityxml /><clientaddresses /></Client></Clients>");
             var port = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
             port.Start();
-            address = "http://127.0.0.1:" + ((System.Net.IPEndPoint)port.LocalEndpoint).Port + "/";
+            string address = "http://127.0.0.1:" + ((System.Net.IPEndPoint)port.LocalEndpoint).Port + "/";
             port.Stop();
             File.WriteAllText(Path.Combine(folder, "paradigmIP.config"), "<CONFIGURATION><config RemoteServer1=\"" + address +
                 "\"/><config SecureService=\"SecureServices.asmx\"/><config AutoloaderService=\"AutoloaderServices.asmx\"/>" +
                 "<config UserManagement=\"UserManagementServices.asmx\"/></CONFIGURATION>");
+            File.WriteAllText(Path.Combine(folder, "Autoloader.config"), "<configuration><autoloader RemoteServer1=\"" + address +
+                "\" SecureService=\"SecureServices.asmx\" AutoloaderService=\"AutoloaderServices.asmx\" /></configuration>");
             server = Process.Start(new ProcessStartInfo("mono", "AutoloaderServices.exe " + address + " \"" + serverFolder + "\"")
                 { WorkingDirectory = folder, UseShellExecute = false, RedirectStandardOutput = true });
             server.StandardOutput.ReadLine();
             return folder;
-        }
-
-        /// <summary>
-        /// A new installation's first start makes the local database, and its login asks for the Autoloader's run, which
-        /// brings the reporting database and its password file from the server.
-        /// </summary>
-        private static void Install(string folder, string address, string refused)
-        {
-            Assert.True(StartAndWaitForWindow(folder, "dealer s3cret runcenterpoint", refused));
-            File.WriteAllText(Path.Combine(folder, "Autoloader.config"), "<configuration><autoloader RemoteServer1=\"" + address +
-                "\" SecureService=\"SecureServices.asmx\" AutoloaderService=\"AutoloaderServices.asmx\" /></configuration>");
-            var autoloader = new ProcessStartInfo("mono", "Autoloader.exe dealer s3cret NONE silentmode") { WorkingDirectory = folder, UseShellExecute = false };
-            autoloader.EnvironmentVariables["MONO_IOMAP"] = "all";
-            using (Process run = Process.Start(autoloader))
-                run.WaitForExit();
-            Assert.True(File.Exists(Path.Combine(folder, "Reporting.db3")) && File.Exists(Path.Combine(folder, "reporting.dat")));
         }
 
         private static string Refused()
@@ -119,22 +105,23 @@ namespace Suite.Tests
             }
         }
 
-        // After the Autoloader's first run, the user and password given on the command line go through the program's own
-        // login (clsAuthenticate against the sign-in stand-in), the user accepts the licence agreement, the login's
+        // On a new installation's first start, the user and password given on the command line go through the program's
+        // own login (clsAuthenticate against the sign-in stand-in), which makes the local database and runs the Autoloader
+        // (it brings the reporting database and its password file), the user accepts the licence agreement, the login's
         // synchronisation copies the user, its clients and the server's time stamp into the local database, which lifts the
         // application's expiry, and the main window opens with its quotes' start page. With the server away, a local
         // login then finds the synchronised user.
         [Fact]
         public void ADealerLogsInSynchronisesAndLaterLogsInLocally()
         {
-            string folder = MakeInstallation(out Process server, out string address);
+            string folder = MakeInstallation(out Process server);
             try
             {
-                Install(folder, address, Refused());
-                Assert.True(Application(folder).ApplicationDisabled);
                 Assert.True(StartAndWaitForWindow(folder, "dealer s3cret runcenterpoint", WeltaRia.CenterpointResources.Strings.StartPageTabName));
+                Assert.True(File.Exists(Path.Combine(folder, "Reporting.db3")) && File.Exists(Path.Combine(folder, "reporting.dat")));
                 Assert.True(File.Exists(Path.Combine(folder, "server", "eula.txt")));
                 var application = Application(folder);
+                Assert.NotEqual(DateTime.MinValue, application.LocalDataAccess.GetLastServerTimeStamp());
                 Assert.False(application.ApplicationDisabled);
                 // The quote's print choices: the reporting database's quote layout, for one quote.
                 Assert.Contains(ZALDETIA.CenterpointUI.PrintQuoteReport.GetAvailableCenterpointReports(false, new WeltaRia.ProgrammingPoints.ProgrammingPoints(),
@@ -163,7 +150,7 @@ namespace Suite.Tests
         [Fact]
         public void AWrongPasswordIsRefusedWithTheProgramsMessage()
         {
-            string folder = MakeInstallation(out Process server, out _);
+            string folder = MakeInstallation(out Process server);
             try
             {
                 Assert.True(StartAndWaitForWindow(folder, "dealer wrong", Refused()));
