@@ -126,9 +126,9 @@ namespace ZALDETIA.LocalDataAccess
 				string strSQL;
 				DbConnection connection = GetDBConnection();
 
-				// The date is formatted with the invariant culture as MM/dd/yyyy, so the SQL text
-				// does not change with the machine's regional settings.
-				strSQL = "update versions set lastaccessed = " + DBFactory.GetDateSyntax(m_eCenterpointDBType, DateTime.Today.ToString("MM/dd/yyyy", (CultureInfo.InvariantCulture))) +
+				// The date is written as yyyy-MM-dd, which both Jet and SQLite read as a date
+				// whatever the machine's regional settings.
+				strSQL = "update versions set lastaccessed = " + DBFactory.GetDateSyntax(m_eCenterpointDBType, DateTime.Today.ToString("yyyy-MM-dd", (CultureInfo.InvariantCulture))) +
 					" where lastaccessed IS NULL";
 
 				IDbCommand cmd = DBFactory.GetCommand(m_eCenterpointDBType, strSQL, connection);
@@ -150,7 +150,7 @@ namespace ZALDETIA.LocalDataAccess
 					string strSQL;
 					DbConnection connection = GetDBConnection();
 
-					strSQL = "update versions set lastaccessed = " + DBFactory.GetDateSyntax(m_eCenterpointDBType, DateTime.Today.ToString("MM/dd/yyyy", (CultureInfo.InvariantCulture))) +
+					strSQL = "update versions set lastaccessed = " + DBFactory.GetDateSyntax(m_eCenterpointDBType, DateTime.Today.ToString("yyyy-MM-dd", (CultureInfo.InvariantCulture))) +
 						" where VersionID = " + ZALDETIA.CommonLibrary.SQLHelper.GetGuidSyntax(m_eCenterpointDBType, versionID);
 
 					IDbCommand cmd = DBFactory.GetCommand(m_eCenterpointDBType, strSQL, connection);

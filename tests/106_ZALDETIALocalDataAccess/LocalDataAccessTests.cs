@@ -60,6 +60,22 @@ namespace Suite.Tests
             Directory.Delete(folder, true);
         }
 
+        // PK management (019) stamps the versions never opened with today's date, then lists the window and door
+        // configurator's versions with their last access.
+        [Fact]
+        public void ConfiguratorVersions_AreReadBack_WithTheirLastAccessDate()
+        {
+            clsDataAccess lda = CreateLocalDataAccess(out string folder);
+            lda.SetAllPKLastAccessedDates();
+
+            var versions = lda.GetConfiguratorVersions(lda.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor), true, true, true).Tables["Versions"];
+            Assert.Single(versions.Rows);
+            Assert.Equal(1, Convert.ToInt32(versions.Rows[0]["PKVersion"]));
+            Assert.Equal(DateTime.Today, versions.Rows[0]["LastAccessed"]);
+            lda.Dispose();
+            Directory.Delete(folder, true);
+        }
+
         [Fact]
         public void GetNextMessage_ReadsTheHighestRankedSavedMessage()
         {
