@@ -286,7 +286,9 @@ namespace ZALDETIA.AutoloaderLib
 
 		private static string GetFileToLaunch(string filePath, FENMEROProcess.Application app)
 		{
-			return Path.Combine(filePath, GetApplicationExeName(app));
+			// As a full path: a folder that ends in a backslash (the updater's) would leave one before the name, and Mono
+			// would then look for the program's libraries in the folder above it.
+			return Path.GetFullPath(Path.Combine(filePath, GetApplicationExeName(app)));
 		}
 	}
 

@@ -92,7 +92,8 @@ namespace AutoloaderServices
         private static XElement Element(string sName, object oValue)
         {
             string[] aList = oValue as string[];
-            object[] aRecord = oValue as object[];
+            // A string array is also an object array (array covariance): a list, not a record.
+            object[] aRecord = aList == null ? oValue as object[] : null;
             if (oValue is IEnumerable<XElement>)
                 return new XElement(Tns + sName, ((IEnumerable<XElement>)oValue).Select(Namespaced));
             return new XElement(Tns + sName, aRecord != null

@@ -7,8 +7,8 @@ namespace Suite.Tests
 {
     public class AutoloaderTests
     {
-        /// <summary>Copies the Autoloader and its libraries into a new installation folder, as the product installs them.</summary>
-        private static string MakeInstallFolder()
+        /// <summary>Copies the Autoloader, its libraries and its schema file into a new installation folder, as the product installs them.</summary>
+        internal static string MakeInstallFolder()
         {
             string sBuilt = Path.GetDirectoryName(typeof(ZALDETIA.Autoloader.Autoloader).Assembly.Location);
             string sFolder = Path.Combine(Path.GetTempPath(), "autoloader-" + Guid.NewGuid().ToString("N"));
@@ -18,15 +18,16 @@ namespace Suite.Tests
                 if (sFile.EndsWith(".dll") || sFile.EndsWith(".exe") || sFile.EndsWith(".so"))
                     File.Copy(sFile, Path.Combine(sFolder, Path.GetFileName(sFile)));
             }
+            File.Copy(Path.Combine(sBuilt, "DBSchemaUpdater.xml"), Path.Combine(sFolder, "DBSchemaUpdater.xml"));
             File.WriteAllText(Path.Combine(sFolder, "centerpoint.db3"), ""); // an empty local database
             return sFolder;
         }
 
         /// <summary>
         /// Starts the update-service stand-in on a free local port with a server folder of one user, and points the
-        /// installation's Autoloader.config at it.
+        /// installation's Autoloader.config and AutoloaderUpdater.config at it.
         /// </summary>
-        private static Process StartServer(string sFolder, out string sServer)
+        internal static Process StartServer(string sFolder, out string sServer)
         {
             sServer = Path.Combine(sFolder, "server");
             Directory.CreateDirectory(Path.Combine(sServer, "release"));
@@ -37,6 +38,8 @@ namespace Suite.Tests
             oPort.Stop();
             File.WriteAllText(Path.Combine(sFolder, "Autoloader.config"), "<configuration><autoloader RemoteServer1=\"" + sAddress +
                 "\" SecureService=\"SecureServices.asmx\" AutoloaderService=\"AutoloaderServices.asmx\" /></configuration>");
+            File.WriteAllText(Path.Combine(sFolder, "AutoloaderUpdater.config"), "<configuration RemoteServer1=\"" + sAddress +
+                "\" AutoloaderService=\"AutoloaderServices.asmx\" ApplicationName=\"Centerpoint\" />");
             Process oServer = Process.Start(new ProcessStartInfo("mono", "\"" + typeof(AutoloaderServices.Program).Assembly.Location + "\" " + sAddress + " \"" + sServer + "\"")
                 { UseShellExecute = false, RedirectStandardOutput = true });
             oServer.StandardOutput.ReadLine();
@@ -62,7 +65,7 @@ namespace Suite.Tests
             try
             {
                 Assert.Equal(4, RunAutoloader(sFolder, "dealer \"\" NONE silentmode"));
-                Assert.Equal(0, RunAutoloader(sFolder, "dealer s3cret NONE silentmode"));
+                Assert.Equal(5, RunAutoloader(sFolder, "dealer s3cret NONE silentmode")); // logged in, nothing to update
             }
             finally { oServer.Kill(); Directory.Delete(sFolder, true); }
         }
@@ -81,6 +84,8 @@ namespace Suite.Tests
 
                 Assert.Equal(0, RunAutoloader(sFolder, "dealer s3cret NONE silentmode"));
                 Assert.Equal("version 2", File.ReadAllText(Path.Combine(sFolder, "Data", "prices.txt")));
+                // The whole update completes: the schema file finds the new local database up to date.
+                Assert.Contains("All updates completed successfully", File.ReadAllText(Path.Combine(sFolder, "autoloader.log")));
             }
             finally { oServer.Kill(); Directory.Delete(sFolder, true); }
         }

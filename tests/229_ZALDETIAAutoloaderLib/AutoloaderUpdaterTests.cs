@@ -1,8 +1,11 @@
 using System;
 using System.Collections.Generic;
+using System.Diagnostics;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Runtime.Serialization;
+using System.Threading;
 using Xunit;
 using ZALDETIA.AutoloaderUpdater;
 
@@ -27,6 +30,39 @@ namespace Suite.Tests
             string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName()) + Path.DirectorySeparatorChar;
             Directory.CreateDirectory(dir);
             return dir;
+        }
+
+        // The updater as the Autoloader starts it (USER PASSWORD NONE 1, in the installation): it gets the list of the
+        // Autoloader's own files from the server, downloads those that differ, puts them over the installed ones and starts
+        // the Autoloader of the installation again.
+        [Fact]
+        public void UpdaterReplacesTheListedFilesAndStartsTheAutoloaderAgain()
+        {
+            string folder = AutoloaderTests.MakeInstallFolder(), server;
+            Process serverProcess = AutoloaderTests.StartServer(folder, out server);
+            try
+            {
+                Directory.CreateDirectory(Path.Combine(server, "release", "Data"));
+                File.WriteAllText(Path.Combine(server, "release", "Data", "prices.txt"), "version 2");
+                File.WriteAllText(Path.Combine(server, "autoloaderfiles.txt"), "\\Data\\prices.txt\n");
+                Directory.CreateDirectory(Path.Combine(folder, "Data"));
+                File.WriteAllText(Path.Combine(folder, "Data", "prices.txt"), "version 1");
+
+                var start = new ProcessStartInfo("mono", "AutoloaderUpdater.exe dealer s3cret NONE 1") { WorkingDirectory = folder, UseShellExecute = false };
+                start.EnvironmentVariables["MONO_IOMAP"] = "all";
+                using (Process updater = Process.Start(start))
+                    Assert.True(updater.WaitForExit(120000));
+                // The Autoloader it started, until it ends (its command line names it in the installation).
+                string autoloader = Path.Combine(folder, "Autoloader.exe");
+                Func<string, string> commandLine = p => { try { return File.ReadAllText(Path.Combine(p, "cmdline")); } catch (Exception) { return ""; } };
+                for (int i = 0; i < 1200 && Directory.GetDirectories("/proc").Any(p => commandLine(p).Contains(autoloader)); i++)
+                    Thread.Sleep(100);
+
+                Assert.Equal("version 2", File.ReadAllText(Path.Combine(folder, "Data", "prices.txt")));
+                // The Autoloader it started finds the installation up to date.
+                Assert.Contains("No updates available.", File.ReadAllText(Path.Combine(folder, "autoloader.log")));
+            }
+            finally { serverProcess.Kill(); Directory.Delete(folder, true); }
         }
 
         [Fact]
