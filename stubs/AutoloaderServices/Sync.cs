@@ -29,6 +29,14 @@ namespace AutoloaderServices
             Handlers.Add("GetServerTimeStamp", a => new object[] { "Success", "timestamp", DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss") });
             Handlers.Add("GetUserLastUpdate", a => new object[] { "Success", "lastupdate", UserLastUpdate(UserName(new Guid(a["userid"]))) });
             Handlers.Add("FillUserData", FillUserData);
+            // The user management service's user records (its unversioned GetUserInfo, as this server's versioning says): for
+            // each user asked for (the zipped user elements of the client's serialization), its id, name and the fields of its
+            // file, as the client reads a user; a user without a file is not found, and no users is the empty list.
+            Handlers.Add("GetUserInfo", a => new object[] { Convert.ToBase64String(ZipText(string.Concat(
+                XElement.Parse("<users>" + UnzipText(Convert.FromBase64String(a["data"])) + "</users>").Elements("user")
+                    .Select(u => UserName(new Guid((string)u.Element("UserID").Attribute("Value")))).Where(n => n != null && File.Exists(UserFile(n)))
+                    .Select(n => new XElement("user", new XElement("UserID", new XAttribute("Value", UserId(n))), new XElement("UserName", new XAttribute("Value", n)),
+                        XDocument.Load(UserFile(n)).Root.Elements().Select(f => new XElement(f.Name, new XAttribute("Value", f.Value)))))))) });
             Handlers.Add("GetUserCacheOptions", a => new object[] { "Success", "cacheOptions", "" });
             Handlers.Add("GetUserGroups", a => new object[] { "Success", "gl", Records("Groups.xml")
                 .Where(g => (string)g.Element("GroupID") == UserField(UserName(new Guid(a["UserID"])), "GroupID")) });

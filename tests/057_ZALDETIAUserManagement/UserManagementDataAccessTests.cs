@@ -72,6 +72,34 @@ namespace Suite.Tests
       }
     }
 
+    // The user's record as the client's windows read it (ClassLibrary.GetUserInfo, e.g. Tools > Change password) from the
+    // server's stand-in: the fields of the user's file on the server; a user the server holds no file for is not found.
+    [Fact]
+    public void UserInfoIsReadFromTheServersUserFile()
+    {
+      using (var server = new DealerServer())
+      {
+        string folder = Path.Combine(server.Folder, "server");
+        Directory.CreateDirectory(Path.Combine(folder, "users"));
+        File.WriteAllText(Path.Combine(folder, "users.txt"), "jdoe s3cret\nann s3cret\n");
+        File.WriteAllText(Path.Combine(folder, "users", "jdoe.xml"), "<User><CompanyName>Smith Windows</CompanyName><CustomField1>Y</CustomField1></User>");
+        server.Start();
+        new ZALDETIA.CommonLibrary.Security.Encryption().Encrypt("<CONFIGURATION/>", Path.Combine(server.Folder, "Paradigm.config.enc"));
+        File.WriteAllText(Path.Combine(server.Folder, "paradigmIP.config"), "<CONFIGURATION><config RemoteServer1=\"" + server.Address +
+          "\" UserManagement=\"UserManagementServices.asmx\" SecureService=\"SecureServices.asmx\"/></CONFIGURATION>");
+        var config = new clsApplicationConfiguration(server.Folder);
+        // The stand-in's user ids are made from the names, as its login gives them.
+        Func<string, Guid> id = name => new Guid(System.Security.Cryptography.MD5.Create().ComputeHash(Encoding.UTF8.GetBytes(name)));
+
+        WeltaRia.WebCommon.UserDataMgt info = ClassLibrary.GetUserInfo(config, new ZALDETIA.User.clsUser { UserID = id("jdoe"), UserName = "jdoe" });
+        Assert.Equal(id("jdoe"), info.UserID);
+        Assert.Equal("jdoe", info.UserName);
+        Assert.Equal("Smith Windows", info.CompanyName);
+        Assert.Equal("Y", info.CustomField1);
+        Assert.Null(ClassLibrary.GetUserInfo(config, new ZALDETIA.User.clsUser { UserID = id("ann"), UserName = "ann" }));
+      }
+    }
+
     // Without any server configured no data access is made.
     [Fact]
     public void NoConfiguredServerIsRefused()
