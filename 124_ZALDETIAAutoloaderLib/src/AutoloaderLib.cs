@@ -977,6 +977,12 @@ namespace ZALDETIA.AutoloaderLib
             {
                 return GetCurrentReportingSQLiteDBVersion();
             }
+            // A new installation has no reporting database yet: -1, as a failed read gives, without an Access
+            // connection to a file that isn't there (under Mono its finalizer would end the run).
+            if (!File.Exists(RootDirectory + REPORTING_DB))
+            {
+                return -1;
+            }
             return GetCurrentDBVersion(RootDirectory + REPORTING_DB);
         }
 

@@ -91,6 +91,21 @@ namespace Suite.Tests
         }
 
         [Fact]
+        public void BringsTheReportingDatabaseToANewInstallation()
+        {
+            string sFolder = MakeInstallFolder(), sServer;
+            Process oServer = StartServer(sFolder, out sServer);
+            try
+            {
+                File.WriteAllText(Path.Combine(sServer, "reportingversion.txt"), "1");
+                // No reporting database yet: the run reads no version from one (an Access connection would end it under Mono).
+                Assert.Equal(0, RunAutoloader(sFolder, "dealer s3cret NONE silentmode"));
+                Assert.True(File.Exists(Path.Combine(sFolder, "Reporting.db3")) && File.Exists(Path.Combine(sFolder, "reporting.dat")));
+            }
+            finally { oServer.Kill(); Directory.Delete(sFolder, true); }
+        }
+
+        [Fact]
         public void RefusesToRunInAServerFolder()
         {
             string sFolder = MakeInstallFolder();
