@@ -110,6 +110,29 @@ namespace Suite.Tests
             }
         }
 
+        // File > Exit: the main window, made as CenterpointMain's RunMainForm makes it for a dealer, closes and is disposed
+        // without an exception (its Dispose names WPF's RenderCapability, so under Mono it could not run at all), and the
+        // project made in it (File > New > New project) is in the preferences it stored on closing.
+        [Fact]
+        public void MainWindow_ExitClosesIt_AndStoresTheProjectsMadeInIt()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "pct-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            clsApplicationObject app = CreateAppWithClient(dir, Guid.NewGuid());
+            var form = new WeltaRia.ClientApplication.Form1(dir, app, new WeltaRia.ProgrammingPoints.ProgrammingPoints(), System.Drawing.SystemIcons.Application,
+                LoginState.LoginPass, false, DateTime.Now, TimeSpan.Zero);
+            form.Show();
+            var file = (ToolStripMenuItem)form.MainMenuStrip.Items["mnuFile"];
+            ((ToolStripMenuItem)file.DropDownItems["mnuNew"]).DropDownItems["mnuNewProject"].PerformClick();
+
+            file.DropDownItems["mnuExit"].PerformClick();
+
+            Assert.True(form.IsDisposed);
+            var stored = new System.Xml.XmlDocument();
+            stored.Load(Path.Combine(dir, "ApplicationPreferences.xml"));
+            Assert.Equal("<Project>Project</Project>", stored.DocumentElement["ProjectsXML"].InnerText);
+        }
+
         // A quote whose child quotes are not on this computer can be expanded: expanding it asks the main window for them
         // (LoadChildQuotesForTree, which offers to import them) instead of showing an empty branch.
         [Fact]
