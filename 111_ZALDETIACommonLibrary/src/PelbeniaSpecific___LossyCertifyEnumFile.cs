@@ -354,9 +354,7 @@ namespace ZALDETIA.CommonLibrary
 	public enum LineItemControlDictionaryTypes
 	{
 		Hardware,
-		Software,
-		// Named by the configurator's screens (132).
-		SoftwareMode = 2
+		Software
 	}
 
 	public enum LineItemControlViews
@@ -2124,10 +2122,7 @@ namespace ZALDETIA.CommonLibrary
 	{
 		None,
 		Partial,
-		Hardware,
-		// Named by the configurator's screens (132).
-		Tier0 = 3,
-		Tier2 = 4
+		Hardware
 	}
 
 	public enum ReportExportTypesEnum

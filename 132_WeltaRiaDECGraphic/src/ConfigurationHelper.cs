@@ -47,7 +47,7 @@ namespace WeltaRia.DECGraphic
             //No Hardware 3D, tier 0
             //feature switch HardwareRendering false, any hardware.
             //Have hardware but are instructed to disable it.
-            if (renderingTier == RenderingTiers.Tier0)
+            if (renderingTier == RenderingTiers.None)
             {
                 boolSoftwareRendering = true;
             }
@@ -57,7 +57,7 @@ namespace WeltaRia.DECGraphic
             }
 
             //Both of the Implicit triggers for hardware rendering are false.
-            if ((boolSoftwareRendering == true) && (renderingTier == RenderingTiers.Tier2)) //Supported and wanted.
+            if ((boolSoftwareRendering == true) && (renderingTier == RenderingTiers.Hardware)) //Supported and wanted.
             {
                 boolHardwareRendering = true;
             }
@@ -65,7 +65,7 @@ namespace WeltaRia.DECGraphic
             stylesLoaded = false;
 
             //Only do this if we're not currently using the right rendering mode.
-            if ((allStyles == null) || (((boolSoftwareRendering == true) && (currentStylesDictionaryType == LineItemControlDictionaryTypes.Hardware)) || ((boolSoftwareRendering == false) && (currentStylesDictionaryType == LineItemControlDictionaryTypes.SoftwareMode))))
+            if ((allStyles == null) || (((boolSoftwareRendering == true) && (currentStylesDictionaryType == LineItemControlDictionaryTypes.Hardware)) || ((boolSoftwareRendering == false) && (currentStylesDictionaryType == LineItemControlDictionaryTypes.Software))))
             {
                 stylesLoaded = true;
                 // A new dictionary replaces the caller's through the ref parameter, so styles from
@@ -124,7 +124,7 @@ namespace WeltaRia.DECGraphic
                         // brands without one share the same key.
                         if ((boolHardwareRendering == true) && File.Exists(zeroBrandForHardware))
                         {
-                            lineItemStyleDictionaryTypeToUse = LineItemControlDictionaryTypes.SoftwareMode;
+                            lineItemStyleDictionaryTypeToUse = LineItemControlDictionaryTypes.Software;
                             baseFileForBrand = zeroBrandForHardware;
 
                             //handle if customization resources are present
@@ -161,7 +161,7 @@ namespace WeltaRia.DECGraphic
                         // custom files are still accepted as fallbacks.
                         if ((baseFileForBrand == null) && (boolSoftwareRendering == true) && File.Exists(zeroBrandSoftwareFile))
                         {
-                            lineItemStyleDictionaryTypeToUse = LineItemControlDictionaryTypes.SoftwareMode;
+                            lineItemStyleDictionaryTypeToUse = LineItemControlDictionaryTypes.Software;
                             baseFileForBrand = zeroBrandSoftwareFile;
 
                             //handle if customization resources are present
