@@ -228,7 +228,7 @@ namespace ZALDETIA.LocalDataAccess
 				{
 					while (reader.Read())
 					{
-						maxRows = (reader["MaxContacts"] != System.DBNull.Value ? (int)reader["MaxContacts"] : 1);
+						maxRows = (reader["MaxContacts"] != System.DBNull.Value ? Convert.ToInt32(reader["MaxContacts"]) : 1);
 						if (Paging)
 						{
 							maxPage = (maxRows + contactsPerPage - 1) / contactsPerPage;

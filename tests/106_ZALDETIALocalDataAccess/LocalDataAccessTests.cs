@@ -76,6 +76,24 @@ namespace Suite.Tests
             Directory.Delete(folder, true);
         }
 
+        // The contact search (File > Edit > Contact with server contacts, the new quote's contact search) finds a stored
+        // contact by its last name; its count of matching contacts comes back from SQLite as a 64-bit number.
+        [Fact]
+        public void ContactSearch_FindsTheStoredContactByItsLastName()
+        {
+            clsDataAccess lda = CreateLocalDataAccess(out string folder);
+            ClientsStruct contact = new ClientsStruct { ShipName = "Ann Smith", ShipFirstName = "Ann", ShipLastName = "Smith" };
+            lda.AddClient(ref contact);
+            var search = new ZALDETIA.CommonLibrary.NameValue.SqlSearchList();
+            search.Add(new ZALDETIA.CommonLibrary.NameValue.SqlSearch { FieldName = "ShipLastName", FieldType = typeof(string), Search = "Smith" });
+
+            ClientsStructSearchResult found = Assert.Single(lda.PerformContactSearch(search));
+            Assert.Equal(contact.ClientID, found.ContactID);
+            Assert.Equal("Ann Smith", found.ShipName);
+            lda.Dispose();
+            Directory.Delete(folder, true);
+        }
+
         [Fact]
         public void GetNextMessage_ReadsTheHighestRankedSavedMessage()
         {
