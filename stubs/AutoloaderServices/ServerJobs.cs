@@ -1,8 +1,8 @@
 // The stand-in's answers to the dealer's server jobs (QuoteService.asmx and the quote calls of SecureServices.asmx): save
 // a quote to the server and download it, order, certify, lead time and booking, the server's messages, the archive
-// restore, the quote search, the support files and the PK download list. The server keeps what it is sent and answers
-// from it; it decides no business rule: an order, certify, lead time or booking request is accepted, and the answer
-// carries the status it moves the quote to and the quote's own values.
+// restore, the quote search, a project's id and data, a quote's related quotes, the support files and the PK download
+// list. The server keeps what it is sent and answers from it; it decides no business rule: an order, certify, lead time
+// or booking request is accepted, and the answer carries the status it moves the quote to and the quote's own values.
 // In SERVERFOLDER, optional: pkversions.xml: the PK versions offered (an ArrayOfPKVersionInfo, one PKVersionInfo a
 // version: ConfiguratorID, Version, VersionID, ReleaseDate, PKType, ...). Written here: quotes/QUOTEID/quote.xml: the quote
 // as the client serializes it, with the quote number (given in the order quotes come in), the time it last changed on
@@ -77,14 +77,28 @@ namespace AutoloaderServices
             Handlers.Add("DoAdvanceSearchBinary2", a => {
                 XElement[] aFields = XElement.Parse(Encoding.UTF8.GetString(Convert.FromBase64String(a["arySearchFccSerialization"])))
                     .Element("FieldsList").Elements("Field").ToArray();
-                string sQuotes = Path.Combine(s_sFolder, "quotes");
-                XElement[] aQuotes = (Directory.Exists(sQuotes) ? Directory.GetFiles(sQuotes, "quote.xml", SearchOption.AllDirectories) : new string[0])
-                    .Select(f => XElement.Load(f)).Where(q => aFields.All(f => string.IsNullOrEmpty((string)f.Element("Value")) ||
+                XElement[] aQuotes = HeldQuotes().Where(q => aFields.All(f => string.IsNullOrEmpty((string)f.Element("Value")) ||
                         string.Equals(SearchValue(q, (string)f.Element("FieldName")), ((string)f.Element("Value")).Trim(), StringComparison.OrdinalIgnoreCase))).ToArray();
                 XElement oResult = new XElement("SearchResult", new XElement("SearchResultList", aQuotes.Select(q => new XElement("FieldCollection",
                     new XElement("FieldsList", new[] { "QuoteID" }.Concat(aFields.Select(f => (string)f.Element("FieldName"))).Select(n =>
                         new XElement("Field", new XElement("FieldName", n), new XElement("Value", SearchValue(q, n)))))))));
                 return new object[] { Encoding.UTF8.GetBytes(oResult.ToString()) }; });
+            // A project by its name: the server's projects are those its quotes name (their projectname and projectid), -1 when none.
+            Handlers.Add("GetProjectID", a => {
+                int iProject = HeldQuotes().Where(q => SearchValue(q, "projectname") == a["projectName"])
+                    .Select(q => (int?)q.Element("projectid") ?? -1).DefaultIfEmpty(-1).Max();
+                return new object[] { iProject < 0 ? "DataNotFoundInDatabase" : "Success", "projectID", iProject }; });
+            // A project's data: the project of a held quote with that project id (its projectinfo).
+            Handlers.Add("LoadProject", a => {
+                string sProject = HeldQuotes().Where(q => (string)q.Element("projectid") == a["projectID"])
+                    .Select(q => (string)q.Element("projectinfo")).FirstOrDefault(p => p != null);
+                return new object[] { sProject == null ? "DataNotFoundInDatabase" : "Success", "psXMLSerialization", sProject ?? "" }; });
+            // The quotes related to a quote: the other quote of each parent or child relationship that names it in a quote held.
+            Handlers.Add("GetAllRelatedQuoteIDs", a => {
+                Guid gQuote = new Guid(a["quoteID"]);
+                return new object[] { "Success", "QIDs", GuidList(HeldQuotes().SelectMany(q => q.Elements("parentquotes").Concat(q.Elements("childquotes")).Elements("quote"))
+                    .Select(r => new[] { new Guid((string)r.Element("parentid")), new Guid((string)r.Element("childid")) }).Where(r => r.Contains(gQuote))
+                    .SelectMany(r => r).Where(g => g != gQuote).Distinct()) }; });
             Handlers.Add("SaveCompressedLinesToServer", SaveLines);
             // A quote saved: it gets its number if it has none, and the time it changed.
             foreach (string sMethod in new[] { "SaveCompressedQuoteToServer3", "SaveCompressedQuoteToServer4" })
@@ -186,6 +200,13 @@ namespace AutoloaderServices
             string sFolder = Path.Combine(s_sFolder, "quotes", gQuote.ToString());
             Directory.CreateDirectory(Path.Combine(sFolder, "lines"));
             return sFolder;
+        }
+
+        /// <summary>The quotes the server holds, as quotes/*/quote.xml keeps them.</summary>
+        private static IEnumerable<XElement> HeldQuotes()
+        {
+            string sQuotes = Path.Combine(s_sFolder, "quotes");
+            return (Directory.Exists(sQuotes) ? Directory.GetFiles(sQuotes, "quote.xml", SearchOption.AllDirectories) : new string[0]).Select(f => XElement.Load(f));
         }
 
         private static string QuoteFile(Guid gQuote)

@@ -33,10 +33,30 @@ namespace AutoloaderServices
             // each user asked for (the zipped user elements of the client's serialization), its id, name and the fields of its
             // file, as the client reads a user; a user without a file is not found, and no users is the empty list.
             Handlers.Add("GetUserInfo", a => new object[] { Convert.ToBase64String(ZipText(string.Concat(
-                XElement.Parse("<users>" + UnzipText(Convert.FromBase64String(a["data"])) + "</users>").Elements("user")
-                    .Select(u => UserName(new Guid((string)u.Element("UserID").Attribute("Value")))).Where(n => n != null && File.Exists(UserFile(n)))
+                RequestedUsers(a).Where(n => n != null && File.Exists(UserFile(n)))
                     .Select(n => new XElement("user", new XElement("UserID", new XAttribute("Value", UserId(n))), new XElement("UserName", new XAttribute("Value", n)),
                         XDocument.Load(UserFile(n)).Root.Elements().Select(f => new XElement(f.Name, new XAttribute("Value", f.Value)))))))) });
+            // Whether the user asked for may manage clients: the SecurityXML of its file allows SetupUser or ManageClients.
+            Handlers.Add("CheckForClientManagerSecurityLevel", a => new object[] { RequestedUsers(a)
+                .Any(n => n != null && Allows(UserField(n, "SecurityXML"), "SetupUser", "ManageClients")) });
+            // The clients linked to the user of the id the call names, as client management lists them (their id, name, integration
+            // id, attention flag and status): those of clients/NAME.xml, their serialization zipped in one package.
+            Handlers.Add("InitializeGetClientsAssociatedWith", a => {
+                string sUser = UserName(new Guid(a["clientID"]));
+                Func<XElement, string, int> fnNumber = (c, n) => string.IsNullOrEmpty((string)c.Element(n)) ? 0 : int.Parse((string)c.Element(n));
+                ClientDataList oClients = new ClientDataList();
+                foreach (XElement oClient in sUser == null ? new XElement[0] : XElement.Parse(UserClients(sUser, Guid.Empty)).Elements())
+                    oClients.Add(new ClientData { ClientID = new Guid((string)oClient.Element("clientid")), ClientName = (string)oClient.Element("clientname") ?? "",
+                        IntegrationID = (string)oClient.Element("integrationid") ?? "", NeedsAttention = fnNumber(oClient, "needsattention") != 0,
+                        Status = fnNumber(oClient, "status") });
+                return new object[] { "Success", "compData", GuidList(new[] { Package(ZipText(new ClientData().GetSerialization(oClients))) }) }; });
+            Handlers.Add("GetCompressedData", a => {
+                // A package goes once, as a download's does.
+                byte[] aPackage;
+                if (!s_oPackages.TryGetValue(new Guid(a["dataID"]), out aPackage))
+                    return new object[] { "" };
+                s_oPackages.Remove(new Guid(a["dataID"]));
+                return new object[] { Convert.ToBase64String(aPackage) }; });
             Handlers.Add("GetUserCacheOptions", a => new object[] { "Success", "cacheOptions", "" });
             Handlers.Add("GetUserGroups", a => new object[] { "Success", "gl", Records("Groups.xml")
                 .Where(g => (string)g.Element("GroupID") == UserField(UserName(new Guid(a["UserID"])), "GroupID")) });
@@ -69,6 +89,20 @@ namespace AutoloaderServices
         private static string UserName(Guid gUserID)
         {
             return Lines("users.txt").Select(l => l.Split(' ')[0]).FirstOrDefault(n => UserId(n) == gUserID);
+        }
+
+        /// <summary>The names of the users a user management call asks for (the zipped user elements of its data), null for one not known.</summary>
+        private static IEnumerable<string> RequestedUsers(Dictionary<string, string> a)
+        {
+            return XElement.Parse("<users>" + UnzipText(Convert.FromBase64String(a["data"])) + "</users>").Elements("user")
+                .Select(u => UserName(new Guid((string)u.Element("UserID").Attribute("Value"))));
+        }
+
+        /// <summary>A security document allows one of the actions: its element of that name (in any case) has the value true, 1 or 3.</summary>
+        private static bool Allows(string sSecurity, params string[] aActions)
+        {
+            return !string.IsNullOrEmpty(sSecurity) && XElement.Parse(sSecurity).Elements().Any(e => aActions.Contains(e.Name.LocalName, StringComparer.OrdinalIgnoreCase)
+                && new[] { "true", "1", "3" }.Contains(((string)e.Attribute("value") ?? "").ToLower()));
         }
 
         private static string UserFile(string sUser)

@@ -100,6 +100,40 @@ namespace Suite.Tests
       }
     }
 
+    // Tools > Client management as it opens: the user may manage clients (ManageClients in the security of its file on the
+    // server), and the list holds its clients with their names and numbers; a user without that right is refused.
+    [Fact]
+    public void ClientManagementListsTheClientManagersClients()
+    {
+      using (var server = new DealerServer())
+      {
+        string folder = Path.Combine(server.Folder, "server");
+        Directory.CreateDirectory(Path.Combine(folder, "users"));
+        Directory.CreateDirectory(Path.Combine(folder, "clients"));
+        File.WriteAllText(Path.Combine(folder, "users.txt"), "jdoe s3cret\nann s3cret\n");
+        File.WriteAllText(Path.Combine(folder, "users", "jdoe.xml"), "<User><SecurityXML>&lt;Security&gt;&lt;ManageClients value=\"true\"/&gt;&lt;/Security&gt;</SecurityXML></User>");
+        File.WriteAllText(Path.Combine(folder, "users", "ann.xml"), "<User><SecurityXML>&lt;Security/&gt;</SecurityXML></User>");
+        Guid clientID = Guid.NewGuid();
+        File.WriteAllText(Path.Combine(folder, "clients", "jdoe.xml"), "<Clients><Client><clientid>" + clientID +
+          "</clientid><clientname>Smith Windows</clientname><integrationid>C-100</integrationid></Client></Clients>");
+        server.Start();
+        new ZALDETIA.CommonLibrary.Security.Encryption().Encrypt("<CONFIGURATION/>", Path.Combine(server.Folder, "Paradigm.config.enc"));
+        File.WriteAllText(Path.Combine(server.Folder, "paradigmIP.config"), "<CONFIGURATION><config RemoteServer1=\"" + server.Address +
+          "\" UserManagement=\"UserManagementServices.asmx\" SecureService=\"SecureServices.asmx\"/></CONFIGURATION>");
+        var config = new clsApplicationConfiguration(server.Folder);
+        Func<string, Guid> id = name => new Guid(System.Security.Cryptography.MD5.Create().ComputeHash(Encoding.UTF8.GetBytes(name)));
+        var jdoe = new ZALDETIA.User.clsUser { UserID = id("jdoe"), UserName = "jdoe" };
+        var ann = new ZALDETIA.User.clsUser { UserID = id("ann"), UserName = "ann" };
+
+        Assert.True(ClassLibrary.CreateDataAccess(config, jdoe).IsUserClientManager(ClassLibrary.GetUserInfo(config, jdoe)));
+        WeltaRia.WebCommon.ClientData client = Assert.Single(ClassLibrary.CreateDataAccess(config, jdoe).GetClientCorrespondingTo(jdoe.UserID, false));
+        Assert.Equal(clientID, client.ClientID);
+        Assert.Equal("Smith Windows", client.ClientName);
+        Assert.Equal("C-100", client.IntegrationID);
+        Assert.False(ClassLibrary.CreateDataAccess(config, ann).IsUserClientManager(ClassLibrary.GetUserInfo(config, ann)));
+      }
+    }
+
     // Without any server configured no data access is made.
     [Fact]
     public void NoConfiguredServerIsRefused()

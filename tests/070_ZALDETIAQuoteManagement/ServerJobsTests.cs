@@ -121,6 +121,32 @@ namespace Suite.Tests
             }
         }
 
+        // File > Import quote offers the quotes related to the one imported: a child quote saved to the server names its
+        // parent, and each is the other's related quote.
+        [Fact]
+        public void ImportedQuotesRelatedQuotes_AreTheServersParentAndChild()
+        {
+            using (var server = new DealerServer())
+            {
+                server.Start();
+                clsApplicationObject office = server.Installation("office");
+                clsQuotation parent = DealerServer.SaveNewQuote(office, "Porch doors");
+                clsQuotation child = DealerServer.SaveNewQuote(office, "Porch doors, service");
+                child.ParentQuotes.Add(new QuoteRelationShip { ParentID = parent.QuotationID, ChildID = child.QuotationID });
+                string error = "";
+                Assert.True(new QuoteServerSave(office).DoServerSave(parent, ref error, true), error);
+                Assert.True(new QuoteServerSave(office).DoServerSave(child, ref error, true), error);
+                clsApplicationObject laptop = server.Installation("laptop");
+                var related = new System.Collections.ArrayList();
+
+                Assert.Equal(WeltaRia.WebCommon.ReturnCodes.Success, laptop.RemoteDataAccess.GetAllRelatedQuoteIDS(ref related, parent.QuotationID));
+                Assert.Equal(child.QuotationID, Assert.Single(related));
+                related.Clear();
+                laptop.RemoteDataAccess.GetAllRelatedQuoteIDS(ref related, child.QuotationID);
+                Assert.Equal(parent.QuotationID, Assert.Single(related));
+            }
+        }
+
         // An order: the server takes it as pending, and its answer, a message for the user, moves the quote to Ordered in the
         // local database once the client downloads and processes its messages.
         [Fact]
