@@ -50,6 +50,8 @@ namespace AutoloaderServices
                         IntegrationID = (string)oClient.Element("integrationid") ?? "", NeedsAttention = fnNumber(oClient, "needsattention") != 0,
                         Status = fnNumber(oClient, "status") });
                 return new object[] { "Success", "compData", GuidList(new[] { Package(ZipText(new ClientData().GetSerialization(oClients))) }) }; });
+            // A client's record as client management's Edit shows it: the client of that id in a file of clients/, its serialization zipped.
+            Handlers.Add("GetClientInfo", a => new object[] { Convert.ToBase64String(ZipText(ClientRecord(new Guid(a["clientID"])))) });
             Handlers.Add("GetCompressedData", a => {
                 // A package goes once, as a download's does.
                 byte[] aPackage;
@@ -163,6 +165,37 @@ namespace AutoloaderServices
             XElement oClients = File.Exists(sPath) ? XDocument.Load(sPath).Root : new XElement("Clients");
             oClients.Elements().Where(c => gClientID != Guid.Empty && new Guid((string)c.Element("clientid")) != gClientID).Remove();
             return oClients.ToString();
+        }
+
+        /// <summary>
+        /// The client of this id in the files of clients/ as the client's serialization: a new client's fields, each that the
+        /// file holds with a value (by its name in any case) taking that value, a flag that it holds as a number (needsattention)
+        /// true unless 0; no client when no file holds it.
+        /// </summary>
+        private static string ClientRecord(Guid gClientID)
+        {
+            string sClients = Path.Combine(s_sFolder, "clients");
+            XElement oStored = (Directory.Exists(sClients) ? Directory.GetFiles(sClients, "*.xml") : new string[0])
+                .SelectMany(f => XDocument.Load(f).Root.Elements()).FirstOrDefault(c => new Guid((string)c.Element("clientid")) == gClientID);
+            ClientDataList oClients = new ClientDataList();
+            if (oStored != null)
+                oClients.Add(new ClientData { ClientID = gClientID });
+            XElement oRecord = XElement.Parse(new ClientData().GetSerialization(oClients));
+            foreach (XElement oField in oRecord.Descendants("client").Elements().Where(f => !f.HasElements))
+            {
+                XElement oValue = oStored.Elements().FirstOrDefault(f => string.Equals(f.Name.LocalName, oField.Name.LocalName, StringComparison.OrdinalIgnoreCase));
+                if (oValue == null || oValue.Value == "")
+                    continue;
+                bool bFlag;
+                int iNumber;
+                string sValue = bool.TryParse((string)oField.Attribute("Value") ?? oField.Value, out bFlag) && int.TryParse(oValue.Value, out iNumber)
+                    ? (iNumber != 0).ToString() : oValue.Value;
+                if (oField.Attribute("Value") != null)
+                    oField.SetAttributeValue("Value", sValue);
+                else
+                    oField.Value = sValue;
+            }
+            return oRecord.ToString();
         }
 
         /// <summary>

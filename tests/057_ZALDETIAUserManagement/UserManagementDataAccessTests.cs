@@ -134,6 +134,35 @@ namespace Suite.Tests
       }
     }
 
+    // Client management's Edit (and its refresh of one row) reads the client's record from the server: the fields of its
+    // entry in the server's clients/NAME.xml, whichever user's file holds it.
+    [Fact]
+    public void ClientManagementEditReadsTheClientsRecord()
+    {
+      using (var server = new DealerServer())
+      {
+        string folder = Path.Combine(server.Folder, "server");
+        Directory.CreateDirectory(Path.Combine(folder, "clients"));
+        File.WriteAllText(Path.Combine(folder, "users.txt"), "jdoe s3cret\n");
+        Guid clientID = Guid.NewGuid();
+        File.WriteAllText(Path.Combine(folder, "clients", "jdoe.xml"), "<Clients><Client><clientid>" + clientID + "</clientid><clientname>Smith Windows</clientname>" +
+          "<billaddress1>1 Main St</billaddress1><billphone>555-0100</billphone><needsattention>1</needsattention><minmarkuppct>0.1</minmarkuppct></Client></Clients>");
+        server.Start();
+        new ZALDETIA.CommonLibrary.Security.Encryption().Encrypt("<CONFIGURATION/>", Path.Combine(server.Folder, "Paradigm.config.enc"));
+        File.WriteAllText(Path.Combine(server.Folder, "paradigmIP.config"), "<CONFIGURATION><config RemoteServer1=\"" + server.Address +
+          "\" UserManagement=\"UserManagementServices.asmx\" SecureService=\"SecureServices.asmx\"/></CONFIGURATION>");
+        var jdoe = new ZALDETIA.User.clsUser { UserID = server.UserID, UserName = "jdoe" };
+
+        WeltaRia.WebCommon.ClientData client = Assert.Single(ClassLibrary.CreateDataAccess(new clsApplicationConfiguration(server.Folder), jdoe).GetClientInfo(clientID));
+        Assert.Equal(clientID, client.ClientID);
+        Assert.Equal("Smith Windows", client.ClientName);
+        Assert.Equal("1 Main St", client.BillAddress1);
+        Assert.Equal("555-0100", client.BillPhone);
+        Assert.True(client.NeedsAttention);
+        Assert.Equal(0.1f, client.MinMarkupPct);
+      }
+    }
+
     // Without any server configured no data access is made.
     [Fact]
     public void NoConfiguredServerIsRefused()
