@@ -457,16 +457,15 @@ namespace DorroTo.PropControl
         ptString = EditText,
         ptList = DropList,
         String = EditText, StringList = DropList,
-        // Members the business logic names (appended).
+        // Members the business logic names (appended). The quote search's general text, its pick lists and the texts
+        // it offers to select from (or type) are the text, list and editable list editors.
+        General = EditText, PickList = DropList, TextSelect = DropDown,
         Combo = 13,
         ComboPlus = 14,
         Date = 15,
         DateTime = 16,
-        General = 17,
         Integer = 18,
         List = 19,
-        PickList = 20,
-        TextSelect = 21,
         PredefinedList = 22,
         Item = 23,
         ComboBox = 24,
