@@ -418,3 +418,5 @@ INSERT INTO Versions (VersionID, ConfiguratorID, Version, WorkingPath, PKVersion
     ('5d6c1a0e-3b59-4f0e-9a55-0d1b3c7e3602', '5d6c1a0e-3b59-4f0e-9a55-0d1b3c7e3601', 1, '.', 1, 0, 2, 0, 0),
     ('5d6c1a0e-3b59-4f0e-9a55-0d1b3c7e1302', '5d6c1a0e-3b59-4f0e-9a55-0d1b3c7e1301', 1, '.', 1, 0, 2, 0, 0),
     ('5d6c1a0e-3b59-4f0e-9a55-0d1b3c7e0002', '5d6c1a0e-3b59-4f0e-9a55-0d1b3c7e0001', 1, 'Configurators\PP\PP1', 1, 0, 2, 0, 1);
+-- The installed interface languages that the options window lists and the Autoloader's localization list reads and writes.
+CREATE TABLE Localizations (LCID INT, CultureName TEXT, DisplayName TEXT, IsParent INT, ParentID INT);

@@ -8,6 +8,12 @@ namespace DorroTo.LineItemControl
     public class LineItemViewOptions
     {
         /// <summary>
+        /// The view and child-line choice the user last left a quote with (WPFLineItemContainer.LineItemViewOption);
+        /// held here, outside the WPF container, so that the main window clears it where WPF can't be loaded.
+        /// </summary>
+        public static LineItemViewOptions Kept { get; set; }
+
+        /// <summary>
         /// LineItemControlView which is used for accessing an appropriate view SQL view of the appropriate LineItemMaster and LineItem data
         /// </summary>
         public LineItemControlViews LineItemControlView

@@ -30,7 +30,7 @@ namespace DorroTo.LineItemControl
         /// The view and child-line choice the user last left a quote with; the next container starts from it.
         /// Cleared (null) when the preferences change, so the next container takes the user's preferred view again.
         /// </summary>
-        public static LineItemViewOptions LineItemViewOption { get; set; }
+        public static LineItemViewOptions LineItemViewOption { get { return LineItemViewOptions.Kept; } set { LineItemViewOptions.Kept = value; } }
 
         /// <summary>
         /// The styles and brushes the rows and header use (see StyleHelper); built once by BuildStyleDictionary,

@@ -166,7 +166,7 @@ namespace WeltaRia.ClientApplication
             frmPref.ShowDialog(this);
             // The line item view option is cleared after the preferences dialog closes, so the
             // view picks up changed preferences.
-            WPFLineItemContainer.LineItemViewOption = null;
+            LineItemViewOptions.Kept = null;
          }
       }
       #endregion
