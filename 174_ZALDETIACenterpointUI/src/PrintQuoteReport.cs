@@ -548,9 +548,8 @@ namespace ZALDETIA.CenterpointUI
         {
             string Path;
             // Builds a unique temp name next to the file in m_sAppPath, with a new GUID each call,
-            // e.g. "C:\App\Prog.exe" gives "C:\App\<guid>.xml". m_sAppPath must contain a
-            // backslash, or LastIndexOf returns -1 and Substring throws.
-            Path = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf("\\")) + "\\" + Guid.NewGuid().ToString() + ".xml";
+            // e.g. "C:\App\Prog.exe" gives "C:\App\<guid>.xml" (and "/app/Prog.exe" "/app\<guid>.xml").
+            Path = System.IO.Path.GetDirectoryName(m_sAppPath) + "\\" + Guid.NewGuid().ToString() + ".xml";
             if (m_oAppConfig.EncryptReportingXMLFile)
             {
                 Path += ".enc";

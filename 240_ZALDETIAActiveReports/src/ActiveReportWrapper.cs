@@ -458,6 +458,12 @@ namespace ZALDETIA.ActiveReports
 
         public static object GetXMLDataSource(ActiveReportLayoutType LayoutType, string RecordSetPattern, string DataSource, bool DataSourceIsFile)
         {
+            // A data file that the invoice creator wrote encrypted (".enc", EncryptReportingXMLFile) is read decrypted.
+            if (DataSourceIsFile && DataSource.EndsWith(".enc", StringComparison.OrdinalIgnoreCase))
+            {
+                DataSource = new ZALDETIA.CommonLibrary.Security.Encryption().Decrypt(DataSource);
+                DataSourceIsFile = false;
+            }
             if (LayoutType == ActiveReportLayoutType.Version2)
             {
                 return GetXMLDataSourceV2(RecordSetPattern, DataSource, DataSourceIsFile);

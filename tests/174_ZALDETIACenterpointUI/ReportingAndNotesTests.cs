@@ -70,6 +70,45 @@ namespace Suite.Tests
             }
         }
 
+        // A dealer prints a quote (the main window's Print, PrintChosenReportSingle, which Mono must be able to compile): its
+        // data is packaged beside the program, whose path under Mono has no backslash, encrypted as the default settings ask
+        // (EncryptReportingXMLFile), and the quote report is laid out from it in process, as PrintQuoteReport runs it.
+        [Fact]
+        public void PrintingAQuote_LaysOutTheQuoteReportFromItsEncryptedData()
+        {
+            typeof(WeltaRia.ClientApplication.Form1).GetMethod("PrintChosenReportSingle", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                .MethodHandle.GetFunctionPointer();
+            string dir = Path.Combine(Path.GetTempPath(), "pqe-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            try
+            {
+                new Encryption().Encrypt("<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:1/\"/><config InvoiceXMLAssembly=\"BaseInvoiceCreator\"/><config InvoiceXMLClass=\"WeltaRia.BaseInvoiceCreator\"/></CONFIGURATION>",
+                    Path.Combine(dir, "Paradigm.config.enc"));
+                File.WriteAllText(Path.Combine(dir, "paradigmIP.config"), "<CONFIGURATION/>");
+                var app = new clsApplicationObject(new ApplicationObjectCreationParams { AppPath = dir, AppConfig = new clsApplicationConfiguration(dir), User = new clsUser { UserID = Guid.NewGuid() } });
+                app.DataAccess = app.LocalDataAccess;
+                var quote = new clsQuotation { QuotationID = Guid.NewGuid(), UserQuoteNumber = "Q-2040" };
+                var line = new clsLineItemMaster { LineItemMasterName = "Casement window 36x48", Quantity = 2 };
+                line.AddLineItem(new clsLineItem { Description = "Casement window 36x48", Quantity = 2 });
+                quote.AddLineItemMaster(line);
+                string data = null;
+                using (var printing = new PrintQuoteReport(app, Path.Combine(dir, "SeldaVex.exe"), null, null))
+                    printing.PackageQuote(ref data, quote, null, null, null);
+                Assert.EndsWith(".xml.enc", data);
+
+                string bin = Path.GetDirectoryName(typeof(ReportingAndNotesTests).Assembly.Location);
+                ReportHelper.RunAndExportReport(ReportExportTypes.Html, data, true, File.ReadAllText(Path.Combine(bin, "Quote.rpx")),
+                    "/Order/LineItemMasters/LineItemMaster/LineItems/LineItem", new ActiveReportList(), Path.Combine(dir, "quote.html"), ActiveReportLayoutType.ActiveReportsNine, null, null);
+                string report = File.ReadAllText(Path.Combine(dir, "quote.html"));
+                Assert.Contains("Q-2040", report);
+                Assert.Contains("Casement window 36x48", report);
+            }
+            finally
+            {
+                Directory.Delete(dir, true);
+            }
+        }
+
         // The line's notes window edits the notes the configuration shows at line level: OK stamps the edited note with
         // the user, and the notes it cannot edit or does not show keep their text.
         [Fact]

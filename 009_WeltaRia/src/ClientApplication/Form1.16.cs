@@ -590,7 +590,10 @@ namespace WeltaRia.ClientApplication
 							// may have been switched to the report culture. The name takes the
 							// form "Report-" followed by year-month-day-hourminutesecond and
 							// ".pdf". The title uses the current culture.
-							var assessment = TouchQuote.FormTouchQuoteAssessments.ConstructAssessmentAttachment(oQuoteToPrint, AppObject, File.ReadAllBytes(oPQR.PDFLocation), oSR.ReportName + " - " + dtGenerated.ToString(), "Report-" + dtGenerated.ToString("yyyy-MM-dd-HHmmss", CultureInfo.InvariantCulture) + ".pdf", QuoteAttachmentType.TouchQuoteSignedDocument, dtGenerated);
+							// Made in a local function (a method of its own): under Mono, which has no WPF, a method that
+							// names the TouchQuote window's class can't be compiled, and no report could be printed.
+							QuoteAttachmentBase SignedAttachment() => TouchQuote.FormTouchQuoteAssessments.ConstructAssessmentAttachment(oQuoteToPrint, AppObject, File.ReadAllBytes(oPQR.PDFLocation), oSR.ReportName + " - " + dtGenerated.ToString(), "Report-" + dtGenerated.ToString("yyyy-MM-dd-HHmmss", CultureInfo.InvariantCulture) + ".pdf", QuoteAttachmentType.TouchQuoteSignedDocument, dtGenerated);
+							var assessment = SignedAttachment();
 
 							if (Guid.TryParse(oSR.ReportID, out var reportID))
 							{

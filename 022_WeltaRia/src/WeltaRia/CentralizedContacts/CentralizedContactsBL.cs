@@ -141,8 +141,8 @@ namespace WeltaRia.CentralizedContacts
         }
 
         /// <summary>
-        /// An empty override path falls back to the folder of this assembly, taken as the text
-        /// before the last backslash in its location. The constructor loads the file at once.
+        /// An empty override path falls back to the folder of this assembly. The constructor loads
+        /// the file at once.
         /// </summary>
         public CentralizedContactsConfiguration(string overrideAppPath)
         {
@@ -150,8 +150,7 @@ namespace WeltaRia.CentralizedContacts
 
             if (string.IsNullOrEmpty(overrideAppPath))
             {                
-                m_sAppPath = typeof(CentralizedContactsConfiguration).Assembly.Location;
-                m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf("\\"));
+                m_sAppPath = System.IO.Path.GetDirectoryName(typeof(CentralizedContactsConfiguration).Assembly.Location);
             }
             else
             {
