@@ -291,7 +291,8 @@ namespace ZALDETIA.AdministrativeUI
             {
                 list = m_oAppObject.RemoteDataAccessSQL.GetAllClientGroupings(false, false, false, -1);
 
-                foreach (ColumnHeader ch in lvwGroupings.Columns)
+                // Over a copy of the columns: under Mono the collection refuses a removal while it is enumerated.
+                foreach (ColumnHeader ch in lvwGroupings.Columns.Cast<ColumnHeader>().ToList())
                 {
                     // Matches header text from resources, like the "Type" lookup.
                     if (ch.Text == "ID")

@@ -81,7 +81,8 @@ namespace TenTec.Windows.iGridLib
     {
         public string Key { get; set; }
         public object Text { get; set; }
-        public int Width { get; set; }
+        /// <summary>A column's width unless one is given: the designer's patterns and the grid's DefaultCol leave it.</summary>
+        public int Width { get; set; } = 100;
         public iGColHdrStyle ColHdrStyle { get; set; } = new iGColHdrStyle();
         public bool AllowGrouping { get; set; } = true;
         public bool AllowMoving { get; set; } = true;

@@ -317,9 +317,10 @@ namespace TenTec.Windows.iGridLib
             return col;
         }
 
+        /// <summary>A column of the grid's default width (DefaultCol), as the callers that give none size it afterwards.</summary>
         public iGCol Add(string key, string text)
         {
-            var col = new iGCol(key, text, m_oCols.Count) { Grid = m_oGrid };
+            var col = new iGCol(key, text, m_oCols.Count) { Grid = m_oGrid, Width = m_oGrid.DefaultCol.Width };
             m_oCols.Add(col);
             return col;
         }
