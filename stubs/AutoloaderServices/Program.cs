@@ -14,7 +14,7 @@
 // throttled; a file named "updating": the server is being updated and allows no downloads. The server keeps no local
 // database password. The reporting database (a client's "\Reporting.mdb", zipped): Reporting.db3 and reporting.txt (its
 // password), made here on the first request from Reporting.sql and the layouts (*.rpx) beside this program, its version
-// that of reportingversion.txt. records.log: what the client reports of its runs, and eula.txt:
+// that of reportingversion.txt. records.log: what the client reports of its runs and sessions, and eula.txt:
 // the licence agreement version each user accepted, written here.
 // Each request is logged to stdout; a method it does not serve gets a SOAP fault.
 using System;
@@ -168,9 +168,9 @@ namespace AutoloaderServices
             Handlers.Add("AutoloaderUpdaterGetTotalFileChunk", a => Handlers["GetTotalFileChunk"](a));
             Handlers.Add("AutoloaderUpdaterGetFileChunkNCompress3", a => {
                 a["fileName"] = a["Filename"].Substring(a["Filename"].IndexOf('\\', 1)); return Handlers["GetFileChunkNCompress3"](a); });
-            // What the client reports of its runs: kept in records.log, one call a line.
+            // What the client reports of its runs and sessions: kept in records.log, one call a line.
             foreach (string sMethod in new[] { "InsertAutoloaderSession", "UpdateMachinesAutoloaderLastStarted", "InsertOrUpdateAutoloaderThrottleRecord",
-                "AddDownloadInfo", "UpdateAutoloaderSession", "InsertAutoloaderServerSideRecords" })
+                "AddDownloadInfo", "UpdateAutoloaderSession", "InsertAutoloaderServerSideRecords", "UpdateTerminalServerLoginFlag" })
                 Handlers.Add(sMethod, a => {
                     File.AppendAllText(Path.Combine(s_sFolder, "records.log"), sMethod + " " + string.Join(" ", a.Values) + Environment.NewLine);
                     return new object[] { sMethod.StartsWith("Insert") || sMethod == "UpdateAutoloaderSession" ? null : "Success" }; });

@@ -133,6 +133,44 @@ namespace Suite.Tests
             Assert.Equal("<Project>Project</Project>", stored.DocumentElement["ProjectsXML"].InnerText);
         }
 
+        // The dealer's session is online while the server (its stand-in) answers: the main window, activated by the window
+        // manager of the display (under Mono only one activates a window), starts the network monitor, which finds the server.
+        [Fact]
+        public void MainWindow_OnceActivated_FindsTheServerAndGoesOnline()
+        {
+            string bin = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(typeof(ProjectTreeAndQuoteTests).Assembly.Location), "..", "..", "bin"));
+            string dir = Path.Combine(Path.GetTempPath(), "pct-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            var port = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+            port.Start();
+            string address = "http://127.0.0.1:" + ((System.Net.IPEndPoint)port.LocalEndpoint).Port + "/";
+            port.Stop();
+            var server = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("mono", "\"" + Path.Combine(bin, "AutoloaderServices.exe") + "\" " + address + " \"" + dir + "\"")
+                { UseShellExecute = false, RedirectStandardOutput = true });
+            var manager = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("openbox") { UseShellExecute = false });
+            try
+            {
+                server.StandardOutput.ReadLine();
+                clsApplicationObject app = CreateAppWithClient(dir, Guid.NewGuid(), "<config RemoteServer1=\"" + address + "\"/><config SecureService=\"SecureServices.asmx\"/>" +
+                    "<config PreloadQuoteControls=\"false\"/>");
+                using (var form = new WeltaRia.ClientApplication.Form1(dir, app, new WeltaRia.ProgrammingPoints.ProgrammingPoints(), System.Drawing.SystemIcons.Application,
+                    LoginState.LoginPass, false, DateTime.Now, TimeSpan.Zero))
+                {
+                    Assert.False(app.NetworkIsAvailable);
+                    form.Show();
+                    for (DateTime end = DateTime.Now.AddSeconds(30); !app.NetworkIsAvailable && DateTime.Now < end; System.Threading.Thread.Sleep(100))
+                        Application.DoEvents();
+                    Assert.True(app.NetworkIsAvailable);
+                    app.StopNetworkMonitor();
+                }
+            }
+            finally
+            {
+                manager.Kill();
+                server.Kill();
+            }
+        }
+
         // A quote whose child quotes are not on this computer can be expanded: expanding it asks the main window for them
         // (LoadChildQuotesForTree, which offers to import them) instead of showing an empty branch.
         [Fact]
