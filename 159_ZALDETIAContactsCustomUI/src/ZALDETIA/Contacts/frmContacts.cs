@@ -135,7 +135,8 @@ namespace ZALDETIA.Contacts
         private void AddField(string caption, TextBox box)
         {
             box.Dock = DockStyle.Fill;
-            m_oFields.Controls.Add(new Label { Text = caption, AutoSize = true, Anchor = AnchorStyles.Left });
+            // At the top of its row beside its box: the last row takes the table's spare height, where a centred caption fell below its box.
+            m_oFields.Controls.Add(new Label { Text = caption, AutoSize = true, Anchor = AnchorStyles.Left | AnchorStyles.Top, Margin = new Padding(3, 6, 3, 0) });
             m_oFields.Controls.Add(box);
         }
 
