@@ -255,6 +255,24 @@ namespace WeltaRia.PKLibrary
             }
         }
 
+        // The configurator saves the line's unit configuration and loads it again when the quote calls it on the line (its
+        // price update reloads the window group as its edit does, without a screen).
+        [Fact]
+        public void AConfiguredLine_IsLoadedAgainFromTheUnitConfigurationItWasSavedWith()
+        {
+            using (var install = new Installation())
+            {
+                clsLineItemMaster line = install.Configure().LineItemMaster;
+                string error = null;
+
+                Assert.True(install.Settings.Call.UpdatePrice(ref line, false, false, true, ref error, false), error);
+
+                clsLineItem window = Assert.Single(line.LineItems.Cast<clsLineItem>());
+                Assert.Equal("36 x 48 White", window.Description);
+                Assert.Equal(new[] { 36f, 48f }, new[] { window.FrameWidth, window.FrameHeight });
+            }
+        }
+
         [Fact]
         public void AWidthAboveTheProductsMaximum_IsReportedThroughTheLimitationMessages()
         {

@@ -13,8 +13,10 @@ namespace ZALDETIA.CommonLibrary.StockUnits
         WindowSetBasics,
         WindowDetails,
         Custom,
-        ADPRules,
-        Explicit,
+        // PKSerializationParams.ForStockUnitHashing names the method of a serialization that hashes no stock unit (a
+        // line's own unit configuration, its clone, a plain hash code): the one the parameters hold when none is set.
+        ADPRules = NotSpecified,
+        Explicit = 6,
         DynamicTreeSerialized,
         LocationBasedNoParams,
         LocationBasedWithParams,
