@@ -54,7 +54,7 @@ namespace WeltaRia.BusinessLogic
                         // grille cases set their own kinds.
                         propChangedParams.Operation = TimedInfoOperation.QnA_WindowQuestion;
                         WeltaRia.CommonQAManagement.Applicator applicator = new WeltaRia.CommonQAManagement.Applicator(propChangedParams.WindowGroup);
-                        if (propChangedParams.Question.QuestionType == QuestionTypes.InchesOrFractionOnly)
+                        if (propChangedParams.Question.QuestionType == QuestionTypes.FreeNumeric)
                         {
                             float answer;
                             bool answered = false;
@@ -89,7 +89,7 @@ namespace WeltaRia.BusinessLogic
                                 if (!answered) { propChangedParams.TriggerChange = true; }
                             }
                         }
-                        else if (propChangedParams.Question.QuestionType == QuestionTypes.InputFromList)
+                        else if (propChangedParams.Question.QuestionType == QuestionTypes.FreeText)
                         {
                             string text = propChangedParams.Answer.Text;
                             propChangedParams.TriggerChange = applicator.ApplyQuestionToWindow(propChangedParams.QuestionGroup, propChangedParams.Question, text, propChangedParams.Window, answeredBy);
@@ -97,9 +97,9 @@ namespace WeltaRia.BusinessLogic
                             // changed.
                             bAutoAdvance = true;
                         }
-                        else if (propChangedParams.Question.QuestionType == QuestionTypes.AnswerList || propChangedParams.Question.QuestionType == QuestionTypes.Integer)
+                        else if (propChangedParams.Question.QuestionType == QuestionTypes.MultiChoiceNumeric || propChangedParams.Question.QuestionType == QuestionTypes.MultiChoiceText)
                         {
-                            // List and integer questions are applied only when the answer carries
+                            // List questions (numeric or text) are applied only when the answer carries
                             // an ID; any other answer type is ignored with no refresh.
                             if (propChangedParams.Answer.AnswerType == PropChangedAnswer.AnswerTypes.NameID)
                             {
@@ -112,12 +112,12 @@ namespace WeltaRia.BusinessLogic
                     {
                         WeltaRia.CommonQAManagement.Applicator commonApplicator = new WeltaRia.CommonQAManagement.Applicator(propChangedParams.WindowGroup);
 
-                        if (propChangedParams.Question.QuestionType == QuestionTypes.InputFromList)
+                        if (propChangedParams.Question.QuestionType == QuestionTypes.FreeText)
                         {
                             string text = propChangedParams.Answer.Text;
                             propChangedParams.TriggerChange = commonApplicator.ApplyQuestionToWindowList(propChangedParams.QuestionGroup, propChangedParams.Question, text, propChangedParams.SubunitsForCommon, answeredBy);
                         }
-                        else if (propChangedParams.Question.QuestionType == QuestionTypes.InchesOrFractionOnly)
+                        else if (propChangedParams.Question.QuestionType == QuestionTypes.FreeNumeric)
                         {
                             float answer = 0;
                             bool answered = false;
@@ -142,7 +142,7 @@ namespace WeltaRia.BusinessLogic
                             if (answered && answer != propChangedParams.Question.CurrentFloatValue)
                                 propChangedParams.TriggerChange = commonApplicator.ApplyQuestionToWindowList(propChangedParams.QuestionGroup, propChangedParams.Question, answer, propChangedParams.SubunitsForCommon, answeredBy);
                         }
-                        else if (propChangedParams.Question.QuestionType == QuestionTypes.AnswerList || propChangedParams.Question.QuestionType == QuestionTypes.Integer)
+                        else if (propChangedParams.Question.QuestionType == QuestionTypes.MultiChoiceNumeric || propChangedParams.Question.QuestionType == QuestionTypes.MultiChoiceText)
                         {
                             if (propChangedParams.Answer.AnswerType == PropChangedAnswer.AnswerTypes.NameID)
                             {
@@ -166,7 +166,7 @@ namespace WeltaRia.BusinessLogic
                         // flagged for reset.
                         propChangedParams.ResetGrilleTruncation = true;
 
-                        if (propChangedParams.Dimension.QuestionType == QuestionTypes.InchesOrFractionOnly)
+                        if (propChangedParams.Dimension.QuestionType == QuestionTypes.FreeNumeric)
                         {
                             float answer = 0;
                             bool answered = false;
@@ -237,7 +237,7 @@ namespace WeltaRia.BusinessLogic
                                 propChangedParams.TriggerChange = result;
                             }
                             else
-                             if (propChangedParams.Dimension.QuestionType == QuestionTypes.AnswerList || propChangedParams.Dimension.QuestionType == QuestionTypes.Integer)
+                             if (propChangedParams.Dimension.QuestionType == QuestionTypes.MultiChoiceNumeric || propChangedParams.Dimension.QuestionType == QuestionTypes.MultiChoiceText)
                             {
                                 if (propChangedParams.Answer.AnswerType == PropChangedAnswer.AnswerTypes.NameID)
                                 {
@@ -262,7 +262,7 @@ namespace WeltaRia.BusinessLogic
                         propChangedParams.ResetGrilleTruncation = true;
                         WeltaRia.CommonQAManagement.Applicator applicator = new WeltaRia.CommonQAManagement.Applicator(propChangedParams.WindowGroup);
 
-                        if (propChangedParams.Dimension.QuestionType == QuestionTypes.InchesOrFractionOnly)
+                        if (propChangedParams.Dimension.QuestionType == QuestionTypes.FreeNumeric)
                         {
                             float answer = 0;
                             bool answered = false;
@@ -351,7 +351,7 @@ namespace WeltaRia.BusinessLogic
                         propChangedParams.Operation = TimedInfoOperation.QnA_GrilleApplicationQuestion;
                         propChangedParams.ResetGrilleTruncation = true;
                         WeltaRia.CommonQAManagement.Applicator applicator = new WeltaRia.CommonQAManagement.Applicator(propChangedParams.WindowGroup);
-                        if (propChangedParams.Question.QuestionType == QuestionTypes.InchesOrFractionOnly)
+                        if (propChangedParams.Question.QuestionType == QuestionTypes.FreeNumeric)
                         {
                             try
                             {
@@ -373,13 +373,13 @@ namespace WeltaRia.BusinessLogic
                                 applicator.ApplyGrilleAppQuestionToWindow(propChangedParams.Question, propChangedParams.Question.CurrentFloatValue, propChangedParams.Window, answeredBy);
                             }
                         }
-                        else if (propChangedParams.Question.QuestionType == QuestionTypes.InputFromList)
+                        else if (propChangedParams.Question.QuestionType == QuestionTypes.FreeText)
                         {
                             string text = propChangedParams.Answer.Text;
                             propChangedParams.TriggerChange = applicator.ApplyGrilleAppQuestionToWindow(propChangedParams.Question, text, propChangedParams.Window, answeredBy);
                             bAutoAdvance = true;
                         }
-                        else if (propChangedParams.Question.QuestionType == QuestionTypes.AnswerList || propChangedParams.Question.QuestionType == QuestionTypes.Integer)
+                        else if (propChangedParams.Question.QuestionType == QuestionTypes.MultiChoiceNumeric || propChangedParams.Question.QuestionType == QuestionTypes.MultiChoiceText)
                         {
                             if (propChangedParams.Answer.AnswerType == PropChangedAnswer.AnswerTypes.NameID)
                             {
@@ -393,7 +393,7 @@ namespace WeltaRia.BusinessLogic
                         propChangedParams.Operation = TimedInfoOperation.QnA_GrillePatternQuestion;
                         propChangedParams.ResetGrilleTruncation = true;
                         WeltaRia.CommonQAManagement.Applicator applicator = new WeltaRia.CommonQAManagement.Applicator(propChangedParams.WindowGroup);
-                        if (propChangedParams.Question.QuestionType == QuestionTypes.InchesOrFractionOnly)
+                        if (propChangedParams.Question.QuestionType == QuestionTypes.FreeNumeric)
                         {
                             try
                             {
@@ -414,13 +414,13 @@ namespace WeltaRia.BusinessLogic
                                 applicator.ApplyGrillePatternQuestionToWindow(propChangedParams.Question, propChangedParams.Question.CurrentFloatValue, propChangedParams.Window, answeredBy);
                             }
                         }
-                        else if (propChangedParams.Question.QuestionType == QuestionTypes.InputFromList)
+                        else if (propChangedParams.Question.QuestionType == QuestionTypes.FreeText)
                         {
                             string text = propChangedParams.Answer.Text;
                             propChangedParams.TriggerChange = applicator.ApplyGrillePatternQuestionToWindow(propChangedParams.Question, text, propChangedParams.Window, answeredBy);
                             bAutoAdvance = true;
                         }
-                        else if (propChangedParams.Question.QuestionType == QuestionTypes.AnswerList || propChangedParams.Question.QuestionType == QuestionTypes.Integer)
+                        else if (propChangedParams.Question.QuestionType == QuestionTypes.MultiChoiceNumeric || propChangedParams.Question.QuestionType == QuestionTypes.MultiChoiceText)
                         {
                             if (propChangedParams.Answer.AnswerType == PropChangedAnswer.AnswerTypes.NameID)
                             {

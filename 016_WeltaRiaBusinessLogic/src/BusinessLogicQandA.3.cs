@@ -57,13 +57,13 @@ namespace WeltaRia.BusinessLogic
               str1,
               NumericDisplayParameters: NumericDisplayParameters,
               answeredBy: answeredBy);
-            // The numeric path ends here, so the Pick handling below only ever sees non-numeric
+            // The numeric path ends here, so the list handling below only ever sees non-numeric
             // questions.
             break;
           }
-          // Pick answers are applied only when they carry a NameID. Any other answer shape leaves
+          // List answers are applied only when they carry a NameID. Any other answer shape leaves
           // TriggerChange unchanged.
-          if (propChangedParams.Question.QuestionType != QuestionTypes.Pick && propChangedParams.Question.QuestionType != QuestionTypes.PickCheckBox || propChangedParams.Answer == null || propChangedParams.Answer.AnswerType != PropChangedAnswer.AnswerTypes.NameID)
+          if (propChangedParams.Question.QuestionType != QuestionTypes.MultiChoiceNumeric && propChangedParams.Question.QuestionType != QuestionTypes.MultiChoiceText || propChangedParams.Answer == null || propChangedParams.Answer.AnswerType != PropChangedAnswer.AnswerTypes.NameID)
             break;
           propChangedParams.TriggerChange = ApplyQuestionToWS(propChangedParams.WindowGroup,
             propChangedParams.QuestionGroup,
@@ -372,7 +372,7 @@ namespace WeltaRia.BusinessLogic
             else if (propChangedParams.Question.QuestionType == QuestionTypes.FreeNumericOrNull)
               autoAdvance = true;
           }
-          else if ((propChangedParams.Question.QuestionType == QuestionTypes.Pick || propChangedParams.Question.QuestionType == QuestionTypes.PickCheckBox) && propChangedParams.Answer != null && propChangedParams.Answer.AnswerType == PropChangedAnswer.AnswerTypes.NameID)
+          else if ((propChangedParams.Question.QuestionType == QuestionTypes.MultiChoiceNumeric || propChangedParams.Question.QuestionType == QuestionTypes.MultiChoiceText) && propChangedParams.Answer != null && propChangedParams.Answer.AnswerType == PropChangedAnswer.AnswerTypes.NameID)
           {
             if (propChangedParams.ApplyToAll)
             {
@@ -420,7 +420,7 @@ namespace WeltaRia.BusinessLogic
                 NumericDisplayParameters: NumericDisplayParameters,
                 answeredBy: answeredBy);
               // In this case the FreeNumeric branch applies only to WindowsetIndex and ignores
-              // ApplyToAll, unlike the FreeNumericOrNull and Pick branches.
+              // ApplyToAll, unlike the FreeNumericOrNull and list branches.
               break;
             case QuestionTypes.FreeNumericOrNull:
               string str2 = propChangedParams.Answer.Text;
@@ -447,9 +447,9 @@ namespace WeltaRia.BusinessLogic
                   answeredBy: answeredBy);
               autoAdvance = true;
               break;
-            case QuestionTypes.Pick:
-            case QuestionTypes.PickCheckBox:
-              // Pick answers for pattern questions are passed by DisplayName. The grille app
+            case QuestionTypes.MultiChoiceNumeric:
+            case QuestionTypes.MultiChoiceText:
+              // List answers for pattern questions are passed by DisplayName. The grille app
               // question path passes the ID instead.
               if (propChangedParams.Answer != null && propChangedParams.Answer.AnswerType == PropChangedAnswer.AnswerTypes.NameID)
               {
@@ -583,7 +583,7 @@ namespace WeltaRia.BusinessLogic
                 answeredBy: answeredBy);
             }
           }
-          else if (propChangedParams.Dimension.QuestionType == QuestionTypes.Pick)
+          else if (propChangedParams.Dimension.QuestionType == QuestionTypes.MultiChoiceNumeric)
             propChangedParams.TriggerChange = applicator.ApplyDimensionToWindowGroup(propChangedParams.Dimension,
               propChangedParams.Answer.ID,
               propChangedParams.WindowGroup,
@@ -714,7 +714,7 @@ namespace WeltaRia.BusinessLogic
                 windowset.TrackDimensionChange(secondDimension, callSize.HeightAnswer, answeredBy);
             }
           }
-          else if (propChangedParams.Dimension.QuestionType == QuestionTypes.Pick)
+          else if (propChangedParams.Dimension.QuestionType == QuestionTypes.MultiChoiceNumeric)
           {
             #region LOOP: propChangedParams.Dimension.Answers
             foreach (Answer dimensionAnswer in (ZALDETIAArrayList3) propChangedParams.Dimension.Answers)

@@ -65,8 +65,8 @@ namespace WeltaRia.BusinessLogic
             String ret = String.Empty;
             switch (question.QuestionType)
             {
-                case QuestionTypes.PickList:
-                    // A null current answer on a pick list means no single answer is shared.
+                case QuestionTypes.MultiChoiceNumeric:
+                    // A null current answer on a numeric list means no single answer is shared.
                     // Outside the common view the result stays empty.
                     if (question.CurrentAnswer == null)
                     {
@@ -89,9 +89,9 @@ namespace WeltaRia.BusinessLogic
                         ret = GeneralMath.DoFrontEndConversion(numericDisplayParameters.ConvertMeasurementValues, numericDisplayParameters.BackendMeasurementType
                             , numericDisplayParameters.DisplayMeasurementType, question.UOMConversion, numericDisplayParameters.FractionTolerance, question.CurrentFloatValue);
                     break;
-                case QuestionTypes.Checkbox:
-                    // Checkbox display names are shown as they are, without measurement
-                    // conversion, unlike pick lists.
+                case QuestionTypes.MultiChoiceText:
+                    // Text list display names are shown as they are, without measurement
+                    // conversion, unlike numeric lists.
                     if (question.CurrentAnswer == null)
                     {
                         if (common)
@@ -116,7 +116,7 @@ namespace WeltaRia.BusinessLogic
         }
 
         /// <summary>
-        /// Dimension counterpart of GetQuestionAnswerString. Free text and checkbox dimensions fall
+        /// Dimension counterpart of GetQuestionAnswerString. Free text and text list dimensions fall
         /// to the default branch and flag an invalid type.
         /// </summary>
         public static String GetDimensionAnswerString(Dimension dimension, String mixedAnswerLabel, bool common, ref bool invalidQuestionType, NumericDisplayParameters numericDisplayParameters)
@@ -124,7 +124,7 @@ namespace WeltaRia.BusinessLogic
             String ret = String.Empty;
             switch (dimension.QuestionType)
             {
-                case QuestionTypes.PickList:
+                case QuestionTypes.MultiChoiceNumeric:
                     if (dimension.CurrentAnswer == null)
                     {
                         if (common)
@@ -623,7 +623,7 @@ namespace WeltaRia.BusinessLogic
         }
 
         /// <summary>
-        /// Sets a grille application pick-list or checkbox answer, by answer ID, on every unit in
+        /// Sets a grille application list answer, by answer ID, on every unit in
         /// the window set at ixWSIn, or on windowList when the index is negative. Questions are
         /// matched by DisplayName. Hidden answers are never applied.
         /// </summary>
@@ -648,7 +648,7 @@ namespace WeltaRia.BusinessLogic
                     {
                         if (qcheck.DisplayName == question.DisplayName)
                         {
-                            if (qcheck.QuestionType != QuestionTypes.PickList && qcheck.QuestionType != QuestionTypes.Checkbox)
+                            if (qcheck.QuestionType != QuestionTypes.MultiChoiceNumeric && qcheck.QuestionType != QuestionTypes.MultiChoiceText)
                                 break;
                             foreach (Answer a in qcheck.Answers)
                             {
@@ -686,7 +686,7 @@ namespace WeltaRia.BusinessLogic
 
         /// <summary>
         /// String-answer version. It parses free numeric answers, compares free text, and matches
-        /// pick-list or checkbox answers by their DisplayName.
+        /// list answers by their DisplayName.
         /// </summary>
         private static bool ApplyGrilleAppQuestionToWS(AWindowGroup windowgroup, Question question, WindowList windowList, List<Guid> windows, int ixWSIn, String sAnswer, NumericDisplayParameters NumericDisplayParameters, AnsweredBy answeredby)
         {
@@ -741,7 +741,7 @@ namespace WeltaRia.BusinessLogic
                             }
                             else
                             {
-                                if (qcheck.QuestionType != QuestionTypes.PickList && qcheck.QuestionType != QuestionTypes.Checkbox)
+                                if (qcheck.QuestionType != QuestionTypes.MultiChoiceNumeric && qcheck.QuestionType != QuestionTypes.MultiChoiceText)
                                     break;
                                 foreach (Answer a in qcheck.Answers)
                                 {
@@ -829,7 +829,7 @@ namespace WeltaRia.BusinessLogic
                                 }
                                 else
                                 {
-                                    if (qcheck.QuestionType != QuestionTypes.PickList && qcheck.QuestionType != QuestionTypes.Checkbox)
+                                    if (qcheck.QuestionType != QuestionTypes.MultiChoiceNumeric && qcheck.QuestionType != QuestionTypes.MultiChoiceText)
                                         break;
                                     foreach (Answer a in qcheck.Answers)
                                     {
@@ -900,7 +900,7 @@ namespace WeltaRia.BusinessLogic
         }
 
         /// <summary>
-        /// Only free text and free numeric answers are applied. Pick-list and checkbox answers
+        /// Only free text and free numeric answers are applied. List answers
         /// given as strings return false, and any other type also returns false.
         /// </summary>
         private static bool ApplyQuestionToWS(AWindowGroup windowgroup, QuestionGroup questionGroup, Question question, WindowList windowList, int ixWSIn, String sAnswer, NumericDisplayParameters NumericDisplayParameters, AnsweredBy answeredBy)
@@ -937,8 +937,8 @@ namespace WeltaRia.BusinessLogic
                     }
                     break;
 
-                case QuestionTypes.Checkbox:
-                case QuestionTypes.PickList:
+                case QuestionTypes.MultiChoiceText:
+                case QuestionTypes.MultiChoiceNumeric:
                     break;
             }
             return ret;
@@ -1017,8 +1017,8 @@ namespace WeltaRia.BusinessLogic
                         }
                     }
                     break;
-                case QuestionTypes.PickList:
-                case QuestionTypes.Checkbox:
+                case QuestionTypes.MultiChoiceNumeric:
+                case QuestionTypes.MultiChoiceText:
                     break;
             }
             return ret;

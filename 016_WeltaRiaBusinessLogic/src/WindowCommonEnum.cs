@@ -22,11 +22,6 @@ namespace WeltaRia.BusinessLogic
         GrillePatternQuestion,
         GrillePattern,
         ApplyImage,
-        ResetAppliedImage,
-        // Named by the older DEC controls (243).
-        AllWS = 11,
-        ConnectionPoints = 12,
-        GrilleQuestion = 13,
-        ResetApplyImage = 14
+        ResetAppliedImage
     }
 }

@@ -9,14 +9,6 @@ namespace WeltaRia.BusinessLogic
         Sizing,
         TipToTip,
         TipToTipDisplayOnly,
-        TipToTipDimension,//Display only for the 2nd window in the window group, dimension for all others
-        // Named by the older DEC controls (243).
-        ActiveDimension = 5,
-        DimensionTipToTip = 6,
-        DisplayOnlyDimensionTipToTip = 7,
-        KeepGrow = 8,
-        MeasureType = 9,
-        RODimension = 10,
-        TipToTipType = 11
+        TipToTipDimension//Display only for the 2nd window in the window group, dimension for all others
     }
 }

@@ -25,11 +25,6 @@ namespace WeltaRia.BusinessLogic
         CommonQuestion,
         ApplyImage,
         ResetAppliedImage,
-        // Named by the older DEC controls (243).
-        AddNewStatus = 17,
-        ConnectionPoints = 18,
-        Grille = 19,
-        GrilleQuestion = 20,
         // Named by the configurator's screens (132).
         TreatmentDimension = 21,
         TreatmentQuestion = 22

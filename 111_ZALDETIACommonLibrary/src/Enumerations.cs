@@ -271,7 +271,6 @@ namespace ZALDETIA.CommonLibrary
         estNoStop = None,
         // Named by the older DEC controls (243).
         normal = None,
-        Warning = 128,
         // Named by the configurator's screens (132).
         CWFIX = 129,
         SoftAlert = 130,

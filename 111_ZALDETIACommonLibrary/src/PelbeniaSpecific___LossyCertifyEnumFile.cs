@@ -637,9 +637,6 @@ namespace ZALDETIA.CommonLibrary
 		Hours,
 		Decimal_MM = Metric,
 		Domestic = Imperial,
-		Measurement_Up = 4,
-		Measurement_Down = 5,
-		Measurement_Nearest = 6,
 	    // Members the business logic names (appended).
 	    Unknown = 107,
 	    // Members the business logic names (appended).

@@ -53,11 +53,11 @@ namespace WeltaRia.UI
 		{
 			string sValue = BusinessLogicQandA.GetQuestionAnswerString(question, mixedAnswerLabel, common, ref invalidQuestionType, numericDisplayParameters);
 
-			// MultipleChoice and Continuous set attrType but add no list entries; any other type
-			// leaves attrType as the caller passed it.
+			// Continuous sets attrType but adds no list entries; any other type leaves attrType as
+			// the caller passed it.
 			switch (question.QuestionType)
 			{
-				case QuestionTypes.SingleChoice:
+				case QuestionTypes.MultiChoiceNumeric:
 					attrType = PropAttributeType.DropDownList;
 					if (allAnswers != null)
 					{
@@ -75,12 +75,9 @@ namespace WeltaRia.UI
 						}
 					}
 					break;
-				case QuestionTypes.MultipleChoice:
-					attrType = PropAttributeType.BooleanList;
-					break;
-				// Discrete answers go to the list with their display names unconverted, unlike
-				// SingleChoice.
-				case QuestionTypes.Discrete:
+				// Text answers go to the list with their display names unconverted, unlike
+				// numeric ones.
+				case QuestionTypes.MultiChoiceText:
 					attrType = PropAttributeType.DropDownList;
 					if (allAnswers != null)
 					{
@@ -117,7 +114,7 @@ namespace WeltaRia.UI
 
 			switch (dimension.QuestionType)
 			{
-				case QuestionTypes.SingleChoice:
+				case QuestionTypes.MultiChoiceNumeric:
 					attrType = PropAttributeType.DropDownList;
 					if (allAnswers != null)
 					{

@@ -96,9 +96,9 @@ namespace WeltaRia
 				if(BackendType != ManufacturerMeasurementTypes.Decimal_MM && UOMConversion)
 					MyAnswer = GeneralMath.ConvertMillimetersToInches(MyAnswer);
 			}
-			else if(DisplayType == ManufacturerMeasurementTypes.Measurement_Up
-				|| DisplayType == ManufacturerMeasurementTypes.Measurement_Down
-				|| DisplayType == ManufacturerMeasurementTypes.Measurement_Nearest)
+			else if(DisplayType == ManufacturerMeasurementTypes.Imperial
+				|| DisplayType == ManufacturerMeasurementTypes.ImperialFeet
+				|| DisplayType == ManufacturerMeasurementTypes.ImperialInches)
 			{
 				NumberParser p = new NumberParser();
 				MyAnswer = p.ParseToInches(sAnswer);							// takes care of fraction

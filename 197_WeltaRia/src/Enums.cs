@@ -226,8 +226,6 @@ namespace WeltaRia
         Multiple = 28,
         NotAllowed = 29,
         StdSolid_Locked = 30,
-        // Named by the older DEC controls (243).
-        Common = 31,
         // Members the brickmould PK library (008, 184) names (appended).
         Commonly_Locked = 32,
         // Named by 059's window and door configurator (appended).
@@ -456,9 +454,6 @@ namespace WeltaRia
         Unassigned = 5179,
         // 165's side-by-side form names the door swings (appended).
         LeftHandInSwing = 5180, LeftHandOutSwing, RightHandInSwing,
-        // Named by the older DEC controls (243).
-        Neither = 5183,
-        NotApplicable = 5184,
         // Named by the configurator's screens (132).
         NoAnswer = 5185
     }
@@ -2944,16 +2939,12 @@ namespace WeltaRia
         FreeEntryNumeric = 29,
         FreeForm = 30,
         FreeNumericOrNull = 31,
-        InchesOrFractionOnly = 32,
-        InputFromList = 33,
         MullIntUniqueSelectionCommonLogic = 34,
         Multi = 35,
         MultiChoice = 36,
         MultiSelect = 37,
         NumberFractional = 38,
         OpenText = 39,
-        Pick = 40,
-        PickCheckBox = 41,
         PickList = 42,
         SelectOne = 43,
         SelectOneOrNone = 44,
@@ -3054,14 +3045,8 @@ namespace WeltaRia
         TrueString = 6429,
         // 165's property panels name them (appended).
         Question = 6430, Enumeration, ExtendedAnswerValue,
-        // Named by the older DEC controls (243).
-        FixedPoint = 6433,
-        Calculation = 6434,
-        Image = 6435,
-        RelatedString = 6436,
-        Rule = 6437,
-        Select = 6438,
-        SubQList = 6439,
+        // Named by the older DEC controls (243) and the configurator's screens (132): the list of numeric answers.
+        Select = MultiChoiceNumeric,
         // Named by the configurator's screens (132).
         FreeEntry = 6440,
         ManyChoice = 6441,

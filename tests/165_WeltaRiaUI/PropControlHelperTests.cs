@@ -17,7 +17,7 @@ namespace Suite.Tests
         public void AQuestionFillsThePropertyGridWithItsVisibleAnswersAsAPickList()
         {
             var display = new NumericDisplayParameters(ManufacturerMeasurementTypes.Inches, ManufacturerMeasurementTypes.Inches, CommonFunctions.GetTolerance(MeasurementTypesFractionTolerance.Sixteenth));
-            var question = new Question("Color", QuestionTypes.Discrete);
+            var question = new Question("Color", QuestionTypes.MultiChoiceText);
             var white = new Answer("White", true, 0f);
             question.Answers.Add(white);
             question.Answers.Add(new Answer("Bronze", false, 0f));
@@ -30,14 +30,6 @@ namespace Suite.Tests
 
             Assert.Equal(PropAttributeType.DropList, type);
             Assert.Equal(new[] { "White" }, new[] { ((PropListAnswer)Assert.Single(values)).DisplayName });
-
-            // A multiple choice question is a list of checks, with no pick list.
-            var options = new Question("Options", QuestionTypes.MultipleChoice);
-            options.Answers.Add(new Answer("Screen", true, 0f));
-            values.Clear();
-            PropControlHelper.GetQuestionAnswerString(options, "(differ)", false, values, ref type, ref invalid, display);
-            Assert.Equal(PropAttributeType.DropDownCheckBox, type);
-            Assert.Empty(values);
         }
     }
 }

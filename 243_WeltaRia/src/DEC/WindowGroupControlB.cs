@@ -202,7 +202,7 @@ namespace WeltaRia.DEC
                 oAttr.Values.Add(ParadigmPlus.BusinessLogic.Resources.Strings.GrowAsNeeded);
                 oAttr.Values.Add(ParadigmPlus.BusinessLogic.Resources.Strings.KeepSize);
                 oWGQT = new WindowGroupQuestionTag();
-                oWGQT.eType = ParadigmPlus.BusinessLogic.WindowGroupQuestionEnum.KeepGrow;
+                oWGQT.eType = ParadigmPlus.BusinessLogic.WindowGroupQuestionEnum.Sizing;
                 oWGQT.oD = null; // null, because there isn't a dimension per se ...
                 oAttr.Tag = oWGQT;
                 propControl1.AddCategoryAttribute(gDimensionsCatID, ref oAttr);
@@ -309,15 +309,15 @@ namespace WeltaRia.DEC
             foreach (ParadigmPlus.Dimension dimension in GridFormatDimensions)
             {
                 WindowGroupQuestionTag oWGQT = new WindowGroupQuestionTag();
-                // The tag type marks the row. OnPropChanged gathers only the ActiveDimension rows,
+                // The tag type marks the row. OnPropChanged gathers only the TipToTipDimension rows,
                 // so read-only copies are never passed to the business rules.
                 if (DisplayOnly)
                 {
-                    oWGQT.eType = ParadigmPlus.BusinessLogic.WindowGroupQuestionEnum.RODimension;
+                    oWGQT.eType = ParadigmPlus.BusinessLogic.WindowGroupQuestionEnum.TipToTipDisplayOnly;
                 }
                 else
                 {
-                    oWGQT.eType = ParadigmPlus.BusinessLogic.WindowGroupQuestionEnum.ActiveDimension;
+                    oWGQT.eType = ParadigmPlus.BusinessLogic.WindowGroupQuestionEnum.TipToTipDimension;
                 }                
                 oWGQT.oD = dimension;
                 AddTipToTipDimension(gCategoryID, oWGQT);
@@ -376,8 +376,8 @@ namespace WeltaRia.DEC
             string s;
             switch (oWGQT.oD.QuestionType)
             {
-                case QuestionTypes.Select:
-                case QuestionTypes.YesNo:
+                case QuestionTypes.MultiChoiceNumeric:
+                case QuestionTypes.MultiChoiceText:
                     // question name & current answer display name          
                     if (oWGQT.oD.CurrentAnswer == null)
                     {
@@ -577,7 +577,7 @@ namespace WeltaRia.DEC
 
             switch (oWGQT.oD.QuestionType)
             {
-                case QuestionTypes.Select:
+                case QuestionTypes.MultiChoiceNumeric:
                     // question name & current answer display name          
                     if (oWGQT.oD.CurrentAnswer == null)
                     {
@@ -830,7 +830,7 @@ namespace WeltaRia.DEC
                 WindowGroupQuestionTag wgqt = (WindowGroupQuestionTag)attr.Tag;
 
                 DimensionList ldTipToTipDimensions = new DimensionList();
-                // All ActiveDimension rows across all categories are passed along with the edit,
+                // All TipToTipDimension rows across all categories are passed along with the edit,
                 // so the business rules see the whole active tip-to-tip set and not only the row
                 // that changed.
                 foreach (PropCategoryItem propCategory in this.propControl1.Categories)
@@ -838,7 +838,7 @@ namespace WeltaRia.DEC
                     foreach (PropAttributeItem propAttribute in propCategory.AttributePropItems)
                     {
                         WindowGroupQuestionTag wgqtTip = (WindowGroupQuestionTag)propAttribute.Tag;
-                        if (wgqtTip.eType == ParadigmPlus.BusinessLogic.WindowGroupQuestionEnum.ActiveDimension)
+                        if (wgqtTip.eType == ParadigmPlus.BusinessLogic.WindowGroupQuestionEnum.TipToTipDimension)
                         {
                             ldTipToTipDimensions.Add(wgqtTip.oD);
                         }

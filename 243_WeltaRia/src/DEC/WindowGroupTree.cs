@@ -798,7 +798,7 @@ namespace WeltaRia.DEC {
                 case StopTypeEnum.None:
                     Index = 0;
                     break;
-                case StopTypeEnum.Warning:
+                case StopTypeEnum.SoftStop:
                     Index = 1;
                     break;
                 case StopTypeEnum.Stop:

@@ -225,8 +225,8 @@ namespace WeltaRia.DEC
         }
 
         /// <summary>
-        /// A Discrete dimension counts as unanswered when it has no answer or a blank one, and a
-        /// FixedPoint dimension when its value is -1. Locked dimensions and other types never
+        /// A numeric list dimension counts as unanswered when it has no answer or a blank one, and a
+        /// free numeric dimension when its value is -1. Locked dimensions and other types never
         /// count.
         /// </summary>
         private bool IsDimensionUnlockedAndUnanswered(Dimension oD)
@@ -235,7 +235,7 @@ namespace WeltaRia.DEC
             {
                 switch (oD.QuestionType)
                 {
-                    case QuestionTypes.Discrete:
+                    case QuestionTypes.MultiChoiceNumeric:
                         {
                             if (oD.CurrentAnswer == null || oD.CurrentAnswer.IsBlankAnswer())
                             {
@@ -243,7 +243,7 @@ namespace WeltaRia.DEC
                             }
                             break;
                         }
-                    case QuestionTypes.FixedPoint:
+                    case QuestionTypes.FreeNumeric:
                         {
                             if (oD.Value == -1)
                             {
@@ -911,7 +911,7 @@ namespace WeltaRia.DEC
                 p.Values.Add(Strings.GrowAsNeeded);
                 p.Values.Add(Strings.KeepSize);
                 WindowSetQuestionTag oWGQT = new WindowSetQuestionTag();
-                oWGQT.eType = WindowSetQuestionEnum.KeepGrow;
+                oWGQT.eType = WindowSetQuestionEnum.Sizing;
                 oWGQT.oWS = oWS;
                 p.Tag = oWGQT;
 
@@ -1215,8 +1215,8 @@ namespace WeltaRia.DEC
         /// </summary>
         private void AddWrapQuestion(Question oQ, WrapQuestionTag oWQT, PropCategoryItem oPCI, int mullIndex)
         {
-            // Builds one wrapping property. The display of Discrete and FixedPoint answers is
-            // converted to the display unit. SubQList and String are shown as stored. Any other
+            // Builds one wrapping property. The display of numeric list and free numeric answers is
+            // converted to the display unit. Text list and free text are shown as stored. Any other
             // question type adds nothing.
             string sAnswer = null;
             PropAttributeType oPAT = PropAttributeType.Unspecified;
@@ -1224,7 +1224,7 @@ namespace WeltaRia.DEC
 
             switch (oQ.QuestionType)
             {
-                case QuestionTypes.Discrete:
+                case QuestionTypes.MultiChoiceNumeric:
                     {
                         oPAT = PropAttributeType.List;
 
@@ -1260,7 +1260,7 @@ namespace WeltaRia.DEC
                     }
                     break;
 
-                case QuestionTypes.FixedPoint:
+                case QuestionTypes.FreeNumeric:
                     {
                         oPAT = PropAttributeType.Edit;
 
@@ -1281,7 +1281,7 @@ namespace WeltaRia.DEC
                     }
                     break;
 
-                case QuestionTypes.SubQList:
+                case QuestionTypes.MultiChoiceText:
                     {
                         oPAT = PropAttributeType.List;
 
@@ -1303,7 +1303,7 @@ namespace WeltaRia.DEC
                     }
                     break;
 
-                case QuestionTypes.String:
+                case QuestionTypes.FreeText:
                     {
                         oPAT = PropAttributeType.Edit;
 
@@ -1388,7 +1388,7 @@ namespace WeltaRia.DEC
             DimensionList lWorkingDims = new DimensionList();
             foreach (Dimension d in oWS.Dimensions)
             {
-                if (d.Visible && d.QuestionType == QuestionTypes.FixedPoint)
+                if (d.Visible && d.QuestionType == QuestionTypes.FreeNumeric)
                 {
                     lWorkingDims.Add(d);
                 }
@@ -1404,7 +1404,7 @@ namespace WeltaRia.DEC
             {
                 Dimension oTipToTip = (Dimension)d.Clone();
                 oTipToTip.DimensionID = BusinessLogicQandA.GetStaticWSPropID(oWS.ID,iDimID,m_oStaticPropIDs);
-                oTipToTip.QuestionType = QuestionTypes.FixedPoint;
+                oTipToTip.QuestionType = QuestionTypes.FreeNumeric;
                 oTipToTip.Answers.Clear();
                 oTipToTip.DisplayName = AppConfig.TipToTipTypesWrapper.GetName(TipToTipType) + " " + oTipToTip.DisplayName;
                 if (DisplayOnly)
@@ -1427,11 +1427,11 @@ namespace WeltaRia.DEC
                 WindowSetQuestionTag oWGQT = new WindowSetQuestionTag();
                 if (DisplayOnly == false)
                 {
-                    oWGQT.eType = WindowSetQuestionEnum.TipToTip;
+                    oWGQT.eType = WindowSetQuestionEnum.TipToTipDimension;
                 }
                 else
                 {
-                    oWGQT.eType = WindowSetQuestionEnum.RODimension;
+                    oWGQT.eType = WindowSetQuestionEnum.TipToTipDisplayOnly;
                 }
                 oWGQT.oD = d;
                 oWGQT.oWS = oWS;
@@ -1455,7 +1455,7 @@ namespace WeltaRia.DEC
                 }
 
                 WindowSetQuestionTag oWGQT = new WindowSetQuestionTag();
-                oWGQT.eType = WindowSetQuestionEnum.MeasureType;
+                oWGQT.eType = WindowSetQuestionEnum.TipToTip;
                 oWGQT.oWS = oWS;
                 MeasurementProp.Tag =oWGQT;
 
@@ -1484,7 +1484,7 @@ namespace WeltaRia.DEC
             PropAttributeItem p = null;
             switch (oD.QuestionType)
             {
-                case QuestionTypes.Discrete:
+                case QuestionTypes.MultiChoiceNumeric:
                     {
                         string sValue;
                         if (oD.CurrentAnswer == null)
@@ -1525,8 +1525,8 @@ namespace WeltaRia.DEC
                         }
 
                         // Under frame-out and single-side measuring modes, the entered dimensions
-                        // are locked because the Tip To Tip values drive them. The Discrete list
-                        // does not include FORightOnly, unlike the FixedPoint list below.
+                        // are locked because the Tip To Tip values drive them. The numeric list
+                        // does not include FORightOnly, unlike the free numeric list below.
                         if (oWS.TipToTipType == TipToTipTypes.FOLeftOnly ||
                             oWS.TipToTipType == TipToTipTypes.FrameOut ||
                             oWS.TipToTipType == TipToTipTypes.JumbAlignLeftOnly ||
@@ -1562,7 +1562,7 @@ namespace WeltaRia.DEC
                         oPCI.AttributePropItems.Add(p);
                     }
                     break;
-                case QuestionTypes.FixedPoint:
+                case QuestionTypes.FreeNumeric:
                     {
                         string sValue;
                         if (oD.Value == -1)
@@ -1656,7 +1656,7 @@ namespace WeltaRia.DEC
             PropAttributeItem p = null;
             switch (oD.QuestionType)
             {
-                case QuestionTypes.Discrete:
+                case QuestionTypes.MultiChoiceNumeric:
                     {
                         string sValue;
                         if (oD.CurrentAnswer == null)
@@ -1731,7 +1731,7 @@ namespace WeltaRia.DEC
                         oPCI.AttributePropItems.Add(p);
                     }
                     break;
-                case QuestionTypes.FixedPoint:
+                case QuestionTypes.FreeNumeric:
                     {
                         string sValue;
                         if (oD.Value == -1)
@@ -1855,7 +1855,7 @@ namespace WeltaRia.DEC
                 m_oKeepGrowPAI.Values.Add(Strings.GrowAsNeeded);
                 m_oKeepGrowPAI.Values.Add(Strings.KeepSize);
                 WindowGroupQuestionTag oWGQT = new WindowGroupQuestionTag();
-                oWGQT.eType = WindowGroupQuestionEnum.KeepGrow;
+                oWGQT.eType = WindowGroupQuestionEnum.Sizing;
                 m_oKeepGrowPAI.Tag = oWGQT;
 
                 if (m_gFirstUnlockedAndUnansweredOverallAttribute == Guid.Empty)
@@ -1972,7 +1972,7 @@ namespace WeltaRia.DEC
                     MeasurementProp.Values.Add(sMTD);
                 }
                 WindowGroupQuestionTag oWGQT = new WindowGroupQuestionTag();
-                oWGQT.eType = WindowGroupQuestionEnum.MeasureType;
+                oWGQT.eType = WindowGroupQuestionEnum.TipToTip;
                 oWGQT.oD = null;
                 MeasurementProp.Tag =oWGQT;
 
@@ -2001,7 +2001,7 @@ namespace WeltaRia.DEC
             DimensionList lWorkingDims = new DimensionList();
             foreach (Dimension d in oWG.Dimensions)
             {
-                if (d.Visible && d.QuestionType == QuestionTypes.FixedPoint)
+                if (d.Visible && d.QuestionType == QuestionTypes.FreeNumeric)
                 {
                     lWorkingDims.Add(d);
                 }
@@ -2016,7 +2016,7 @@ namespace WeltaRia.DEC
                 // Clones get IDs by position from a per-control table, so the nth Tip To Tip
                 // dimension keeps the same ID on every rebuild.
                 oTipToTip.DimensionID = BusinessLogicQandA.GetMyDimensionID(iDimID, this.alTipToTipDimensionIDs); // This will ensure that the same dimensions are kept 'together' and assigned the same id, so questions don't cross-answer to other wgs
-                oTipToTip.QuestionType = QuestionTypes.FixedPoint;
+                oTipToTip.QuestionType = QuestionTypes.FreeNumeric;
                 oTipToTip.Answers.Clear();
                 oTipToTip.DisplayName = oWG.ParadigmPlusAppConfig.TipToTipTypesWrapper.GetName(TipToTipType) + " " + oTipToTip.DisplayName;
                 if (DisplayOnly)
@@ -2035,11 +2035,11 @@ namespace WeltaRia.DEC
                 WindowGroupQuestionTag oWGQT = new WindowGroupQuestionTag();
                 if (DisplayOnly == false)
                 {
-                    oWGQT.eType = WindowGroupQuestionEnum.TipToTip;
+                    oWGQT.eType = WindowGroupQuestionEnum.TipToTipDimension;
                 }
                 else
                 {
-                    oWGQT.eType = WindowGroupQuestionEnum.RODimension;
+                    oWGQT.eType = WindowGroupQuestionEnum.TipToTipDisplayOnly;
 
                 }
                 oWGQT.oD = d;
@@ -2201,7 +2201,7 @@ namespace WeltaRia.DEC
                         foreach (Question oQ in oAppQuestions)
                         {
                             oWGQT = new WindowCommonQuestionTag();
-                            oWGQT.oType = WindowCommonEnum.GrilleQuestion;
+                            oWGQT.oType = WindowCommonEnum.GrilleAppQuestion;
                             oWGQT.oQ = oQ;
                             oWGQT.oQG = null;
                             if (oWS != null)
@@ -2319,7 +2319,7 @@ namespace WeltaRia.DEC
                     oConnectionPointsProp.Type = PropAttributeType.Command;
                     WindowCommonQuestionTag oCPQT = null;
                     oCPQT = new WindowCommonQuestionTag();
-                    oCPQT.oType = WindowCommonEnum.ConnectionPoints;
+                    oCPQT.oType = WindowCommonEnum.GrilleConnectionPoints;
                     oCPQT.oQ = null;
                     oCPQT.oQG = null;
                     oCPQT.oD = null;
@@ -2365,7 +2365,7 @@ namespace WeltaRia.DEC
                 oATI.Values.Add("No");
                 oATI.Values.Add("Yes");
                 WindowCommonQuestionTag oWGQT = new WindowCommonQuestionTag();
-                oWGQT.oType = WindowCommonEnum.AllWS;
+                oWGQT.oType = WindowCommonEnum.ApplyToAll;
                 oWGQT.oQ = null;
                 oWGQT.oD = null;
                 oWGQT.oQG = null;
@@ -2448,7 +2448,7 @@ namespace WeltaRia.DEC
                 oApplyImageProp = new PropAttributeItem(APPLY_IMAGE_RESET_LABEL, sValue);
                 oApplyImageProp.Type = PropAttributeType.Command;
                 oWGQT = new WindowCommonQuestionTag();
-                oWGQT.oType = WindowCommonEnum.ResetApplyImage;
+                oWGQT.oType = WindowCommonEnum.ResetAppliedImage;
                 oWGQT.oWL = TargetWindows;
                 oApplyImageProp.Tag = oWGQT;
                 if (m_gFirstUnlockedWindowAttribute == Guid.Empty)
@@ -2797,7 +2797,7 @@ namespace WeltaRia.DEC
 
             switch (oWGQT.oType)
             {
-                case WindowCommonEnum.ConnectionPoints:
+                case WindowCommonEnum.GrilleConnectionPoints:
                     {
                         WeltaRia.PointList List1 = new WeltaRia.PointList();
                         WeltaRia.PointList List2 = new WeltaRia.PointList();
@@ -2893,7 +2893,7 @@ namespace WeltaRia.DEC
                     }
                     break;
 
-                case WindowCommonEnum.ResetApplyImage:
+                case WindowCommonEnum.ResetAppliedImage:
                     {
                         ZALDETIAMessageBox oMessageBox = new ZALDETIAMessageBox("Are you sure you want to remove the image from the selected panel(s)?", "Remove Image Confirmation", MessageBoxButtons.YesNo);
                         if (oMessageBox.ShowDialog() == DialogResult.Yes)
@@ -2970,7 +2970,7 @@ namespace WeltaRia.DEC
                     {
                         bool bGrillesOut = false;
                         BusinessLogicQandA.CommonPropChanged(oCPCP, this.m_oNumericDisplayParameters, ref bGrillesOut, AnsweredBy.System);
-                        if (oWGQT.oType == WindowCommonEnum.AllWS)
+                        if (oWGQT.oType == WindowCommonEnum.ApplyToAll)
                         {
                             // Only the "apply to all windowsets" property changes the static flag.
                             // The flag is shared by every instance, so later edits in any panel
@@ -3004,7 +3004,7 @@ namespace WeltaRia.DEC
                     // Only Tip To Tip edits need their sibling Tip To Tip dimensions. They are
                     // gathered from the same category so the business logic can work out the frame
                     // sizes from the whole set.
-                    if (oWSQT.eType == WindowSetQuestionEnum.TipToTip)
+                    if (oWSQT.eType == WindowSetQuestionEnum.TipToTipDimension)
                     {
                         PropCategoryItem cat = propControl1.FindParentCategory(p);
                         if (cat != null)
@@ -3012,7 +3012,7 @@ namespace WeltaRia.DEC
                             foreach (PropAttributeItem item in cat.AttributePropItems)
                             {
                                 WindowSetQuestionTag tagInfo = (WindowSetQuestionTag)item.Tag;
-                                if (tagInfo != null && tagInfo.eType == WindowSetQuestionEnum.TipToTip)
+                                if (tagInfo != null && tagInfo.eType == WindowSetQuestionEnum.TipToTipDimension)
                                 {
                                     SourceDims.Add(tagInfo.oD);
                                 }
@@ -3091,7 +3091,7 @@ namespace WeltaRia.DEC
                         foreach (PropAttributeItem item in cat.AttributePropItems)
                         {
                             WindowGroupQuestionTag tagInfo = (WindowGroupQuestionTag)item.Tag;
-                            if (tagInfo.eType == WindowGroupQuestionEnum.TipToTip)
+                            if (tagInfo.eType == WindowGroupQuestionEnum.TipToTipDimension)
                             {
                                 SourceDims.Add(tagInfo.oD);
                             }
@@ -3157,11 +3157,11 @@ namespace WeltaRia.DEC
                     }
                     else
                     {
-                        if (oWQT.oQ.QuestionType == QuestionTypes.FixedPoint || oWQT.oQ.QuestionType == QuestionTypes.String)
+                        if (oWQT.oQ.QuestionType == QuestionTypes.FreeNumeric || oWQT.oQ.QuestionType == QuestionTypes.FreeText)
                         {
                             bTriggeredChange = m_oBusinessLogicWrapping.SetAnswer(this.oWG, this.GetMullGroupIndex(oWG.mullWindowGroups, oWQT.gMullWindowGroupID), oWQT.oQ, e.Answer.ToString(), this.m_oNumericDisplayParameters.ConvertMeasurementValues, this.m_oNumericDisplayParameters.BackendMeasurementType, this.m_oNumericDisplayParameters.DisplayMeasurementType, AnsweredBy.System);
                         }
-                        else if (oWQT.oQ.QuestionType == QuestionTypes.Discrete || oWQT.oQ.QuestionType == QuestionTypes.SubQList)
+                        else if (oWQT.oQ.QuestionType == QuestionTypes.MultiChoiceNumeric || oWQT.oQ.QuestionType == QuestionTypes.MultiChoiceText)
                         {
                             PropListAnswer PLA = e.ListAnswer;
                             // A list edit with no selected entry is ignored, and bTriggeredChange

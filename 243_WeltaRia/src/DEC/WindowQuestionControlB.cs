@@ -154,12 +154,12 @@ namespace WeltaRia.DEC
         {
             if (!oD.Locked)
             {
-                if (oD.QuestionType == QuestionTypes.String)
+                if (oD.QuestionType == QuestionTypes.MultiChoiceNumeric)
                 {
                     if (oD.CurrentAnswer == null || oD.CurrentAnswer.IsBlankAnswer())
                         return true;
                 }
-                else if (oD.QuestionType == QuestionTypes.Float)
+                else if (oD.QuestionType == QuestionTypes.FreeNumeric)
                 {
                     if (oD.Value == -1.0f)
                         return true;
@@ -338,7 +338,7 @@ namespace WeltaRia.DEC
                 oParentAttributeItem.Type = PropAttributeType.Label;
                 oParentAttributeItem.Values.Add("hey fix me");
                 WindowQuestionTag oWQT_ADD_STATUS = new WindowQuestionTag();
-                oWQT_ADD_STATUS.eType = WindowQuestionType.AddNewStatus;
+                oWQT_ADD_STATUS.eType = WindowQuestionType.StatusStandard;
                 oWQT_ADD_STATUS.oQ = null;
                 oWQT_ADD_STATUS.oW = oW;
                 oWQT_ADD_STATUS.oAL = null;
@@ -839,7 +839,7 @@ namespace WeltaRia.DEC
             }
 
             //add facing
-            if (oWS.Facing != FacingTypes.NotApplicable)
+            if (oWS.Facing != FacingTypes.NotSupported)
             {
                 PropAttributeItem oFacingPAI = new PropAttributeItem("Facing", oWS.Facing.ToString());
                 oFacingPAI.ID = WeltaRia.BusinessLogic.BusinessLogicQandA.GetStaticWSPropID(oWS.ID, 1, m_oStaticPropIDs);
@@ -987,7 +987,7 @@ namespace WeltaRia.DEC
             DimensionList oInputDimList = new DimensionList();
             foreach (Dimension oD in oWS.Dimensions)
             {
-                if (oD.Visible && oD.QuestionType == QuestionTypes.Float)
+                if (oD.Visible && oD.QuestionType == QuestionTypes.FreeNumeric)
                 {
                     oInputDimList.Add(oD);
                 }
@@ -1003,7 +1003,7 @@ namespace WeltaRia.DEC
             {
                 Dimension oDNew = (Dimension)oD.Clone();
                 oDNew.DimensionID = WeltaRia.BusinessLogic.BusinessLogicQandA.GetStaticWSPropID(oWS.ID, iDimensionOffset, m_oStaticPropIDs);
-                oDNew.QuestionType = QuestionTypes.Float;
+                oDNew.QuestionType = QuestionTypes.FreeNumeric;
                 oDNew.Answers.Clear();
                 oDNew.DisplayName = oWG.ParadigmPlusAppConfig.TipToTipTypesWrapper.GetName(TipToTipType) + " " + oDNew.DisplayName;
                 // Display-only copies lose their ID and are locked, so they cannot be selected as
@@ -1025,11 +1025,11 @@ namespace WeltaRia.DEC
                 WindowSetQuestionTag oWSQT = new WindowSetQuestionTag();
                 if (DisplayOnly)
                 {
-                    oWSQT.eType = WindowSetQuestionEnum.DisplayOnlyTipToTip;
+                    oWSQT.eType = WindowSetQuestionEnum.TipToTipDisplayOnly;
                 }
                 else
                 {
-                    oWSQT.eType = WindowSetQuestionEnum.TipToTip;
+                    oWSQT.eType = WindowSetQuestionEnum.TipToTipDimension;
                 }
                 oWSQT.oD = oD;
                 oWSQT.oWS = oWS;
@@ -1058,7 +1058,7 @@ namespace WeltaRia.DEC
                     oTTPAI.Values.Add(s);
                 }
                 WindowSetQuestionTag oWSQT = new WindowSetQuestionTag();
-                oWSQT.eType = WindowSetQuestionEnum.TipToTipType;
+                oWSQT.eType = WindowSetQuestionEnum.TipToTip;
                 oWSQT.oWS = oWS;
                 oTTPAI.Tag = oWSQT;
                 if (m_gFirstUnlockedAndUnansweredOverallAttribute == Guid.Empty && !oTTPAI.Locked)
@@ -1087,7 +1087,7 @@ namespace WeltaRia.DEC
             string s;
             switch (oD.QuestionType)
             {                    
-                case QuestionTypes.String:
+                case QuestionTypes.MultiChoiceNumeric:
                     //format answer for display
                     if (oD.CurrentAnswer == null)
                         s = String.Empty;
@@ -1149,7 +1149,7 @@ namespace WeltaRia.DEC
 
                     oPCI.AttributePropItems.Add(oPAI);
                     break;
-                case QuestionTypes.Float:
+                case QuestionTypes.FreeNumeric:
                     //format answer for display
                     if (oD.Value == -1)
                         s = String.Empty;
@@ -1199,10 +1199,10 @@ namespace WeltaRia.DEC
                     oPAI.BackGroundColor = WeltaRia.CommonFunctions.GetBackgroundColorForStopType(oD.StopType, oWG.ParadigmPlusAppConfig.UseGrayBackgroundForLockedFields && oPAI.Locked);
 
                     break;
-                case QuestionTypes.Image:
+                case QuestionTypes.FreeText:
                     // not implemented
                     break;
-                case QuestionTypes.RelatedString:
+                case QuestionTypes.MultiChoiceText:
                     // not implemented
                     break;
             }
@@ -1241,7 +1241,7 @@ namespace WeltaRia.DEC
             string s;
             switch (oD.QuestionType)
             {
-                case QuestionTypes.String:
+                case QuestionTypes.MultiChoiceNumeric:
                     //format answer for display
                     if (oD.CurrentAnswer == null)
                         s = String.Empty;
@@ -1300,7 +1300,7 @@ namespace WeltaRia.DEC
                     }
                     oPCI.AttributePropItems.Add(oPAI);
                     break;
-                case QuestionTypes.Float:
+                case QuestionTypes.FreeNumeric:
                     //format answer for display
                     if (oD.Value == -1)
                         s = String.Empty;
@@ -1347,10 +1347,10 @@ namespace WeltaRia.DEC
                     }
                     oPCI.AttributePropItems.Add(oPAI);
                     break;
-                case QuestionTypes.Image:
+                case QuestionTypes.FreeText:
                     // not implemented
                     break;
-                case QuestionTypes.RelatedString:
+                case QuestionTypes.MultiChoiceText:
                     // not implemented
                     break;
             }
@@ -1471,7 +1471,7 @@ namespace WeltaRia.DEC
 
                 // Tip-to-tip entries keep their own lock. Only the plain group dimensions are
                 // locked by a measurement type that derives the size.
-                if (oWGQT.eType != WindowGroupQuestionEnum.DimensionTipToTip)
+                if (oWGQT.eType != WindowGroupQuestionEnum.TipToTipDimension)
                 {
                     if (oWG.TipToTipType == TipToTipTypes.Rough || oWG.TipToTipType == TipToTipTypes.WallMeasuresRO || oWG.TipToTipType == TipToTipTypes.Loose || oWG.TipToTipType == TipToTipTypes.Slight || oWG.TipToTipType == TipToTipTypes.ROLocked)
                     {
@@ -1522,7 +1522,7 @@ namespace WeltaRia.DEC
                     oTTPAI.Values.Add(s);
                 }
                 WindowGroupQuestionTag oWGQT = new WindowGroupQuestionTag();
-                oWGQT.eType = WindowGroupQuestionEnum.TipToTipType;
+                oWGQT.eType = WindowGroupQuestionEnum.TipToTip;
                 oWGQT.oD = null;
                 oTTPAI.Tag = oWGQT;
                 if (m_gFirstUnlockedAndUnansweredOverallAttribute == Guid.Empty && !oTTPAI.Locked)
@@ -1546,7 +1546,7 @@ namespace WeltaRia.DEC
             DimensionList oInputDimList = new DimensionList();
             foreach (Dimension oD in oWG.Dimensions)
             {
-                if (oD.Visible && oD.QuestionType == QuestionTypes.Float)
+                if (oD.Visible && oD.QuestionType == QuestionTypes.FreeNumeric)
                 {
                     oInputDimList.Add(oD);
                 }
@@ -1560,7 +1560,7 @@ namespace WeltaRia.DEC
             {
                 Dimension oDNew = (Dimension)oD.Clone();
                 oDNew.DimensionID = WeltaRia.BusinessLogic.BusinessLogicQandA.GetMyDimensionID(iDimensionOffset, alTipToTipDimensionIDs);
-                oDNew.QuestionType = QuestionTypes.Float;
+                oDNew.QuestionType = QuestionTypes.FreeNumeric;
                 oDNew.Answers.Clear();
                 oDNew.DisplayName = oWG.ParadigmPlusAppConfig.TipToTipTypesWrapper.GetName(TipToTipType) + " " + oDNew.DisplayName;
                 if (DisplayOnly)
@@ -1579,11 +1579,11 @@ namespace WeltaRia.DEC
                 WindowGroupQuestionTag oWGQT = new WindowGroupQuestionTag();
                 if (DisplayOnly)
                 {
-                    oWGQT.eType = WindowGroupQuestionEnum.DisplayOnlyDimensionTipToTip;
+                    oWGQT.eType = WindowGroupQuestionEnum.TipToTipDisplayOnly;
                 }
                 else
                 {
-                    oWGQT.eType = WindowGroupQuestionEnum.DimensionTipToTip;
+                    oWGQT.eType = WindowGroupQuestionEnum.TipToTipDimension;
                 }
                 oWGQT.oD = oD;
                 this.AddWindowGroupDimension(oDimCat, oWGQT);
@@ -1652,7 +1652,7 @@ namespace WeltaRia.DEC
 
         private void AddFacing(PropCategoryItem oDimCat)
         {
-            if (oW.ShowFacing && oW.Facing != FacingTypes.NotApplicable)
+            if (oW.ShowFacing && oW.Facing != FacingTypes.NotSupported)
             {
                 PropCategoryItem oFacingPCI = new PropCategoryItem("Facing");
                 PropAttributeItem oFacingPAI = new PropAttributeItem("Facing", oW.Facing.ToString());
@@ -1752,7 +1752,7 @@ namespace WeltaRia.DEC
                 }
 
                 WindowQuestionTag oWQT = new WindowQuestionTag();
-                oWQT.eType = WindowQuestionType.Grille;
+                oWQT.eType = WindowQuestionType.GrilleApp;
                 oWQT.oQ = null;
                 oWQT.oW = oW;
                 oWQT.oAL = null;
@@ -1776,7 +1776,7 @@ namespace WeltaRia.DEC
                         if (oQ.ShowInDEC && oQ.Visible)
                         {
                             oWQT = new WindowQuestionTag();
-                            oWQT.eType = WindowQuestionType.GrilleQuestion;
+                            oWQT.eType = WindowQuestionType.GrilleAppQuestion;
                             oWQT.oW = oW;
                             oWQT.oQ = oQ;
                             AddQuestion(oQ, oWQT, oGrilleDesignCategory, false);
@@ -1884,7 +1884,7 @@ namespace WeltaRia.DEC
                     oPAI = new PropAttributeItem("Connection Points", "");
                     oPAI.Type = PropAttributeType.Button;
                     oWQT = new WindowQuestionTag();
-                    oWQT.eType = WindowQuestionType.ConnectionPoints;
+                    oWQT.eType = WindowQuestionType.GrilleConnectionPoints;
                     oWQT.oQ = null;
                     oWQT.oW = oW;
                     oWQT.oAL = null;
@@ -1998,7 +1998,7 @@ namespace WeltaRia.DEC
                 else
                 {
                     //add warning message if oQ is locked from common layer
-                    if (!Common && oQ.Locked && oQ.CommonLocked == CommonLock.Common)
+                    if (!Common && oQ.Locked && oQ.CommonLocked == CommonLock.Locked)
                     {
                         sQuestionName += WeltaRia.DEC.WindowQuestionControlB.sLockedName;
                     }
@@ -2187,7 +2187,7 @@ namespace WeltaRia.DEC
             switch (oQ.QuestionType)
             {
                 // MS Q's
-                case QuestionTypes.String:
+                case QuestionTypes.MultiChoiceNumeric:
 
                     oType = PropAttributeType.List;
 
@@ -2215,14 +2215,14 @@ namespace WeltaRia.DEC
                         }
                     }
                     break;
-                case QuestionTypes.Float:
+                case QuestionTypes.FreeNumeric:
                     oType = PropAttributeType.String;
                     if (oQ.CurrentFloatValue == -1)
                         slAnswer = String.Empty;
                     else
                         slAnswer = ZALDETIA.CommonLibrary.GeneralMath.DoFrontEndConversion(m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, oQ.UOMConversion, m_oNumericDisplayParameters.FractionTolerance, oQ.CurrentFloatValue);
                     break;
-                case QuestionTypes.RelatedString:
+                case QuestionTypes.MultiChoiceText:
                     oType = PropAttributeType.List;
                     //format the answer for display
                     if (oQ.CurrentAnswer == null)
@@ -2245,7 +2245,7 @@ namespace WeltaRia.DEC
                     break;
 
                 // NS Q's
-                case QuestionTypes.Image:
+                case QuestionTypes.FreeText:
 
 
                     oType = PropAttributeType.String;
@@ -2395,7 +2395,7 @@ namespace WeltaRia.DEC
                 else
                 {
                     //add warning message if oD is locked from common layer
-                    if (!Common && oD.Locked && oD.CommonLocked == CommonLock.Common)
+                    if (!Common && oD.Locked && oD.CommonLocked == CommonLock.Locked)
                     {
                         sDimName += sLockedName;
                     }
@@ -2582,7 +2582,7 @@ namespace WeltaRia.DEC
                     }
                     break;
                 }
-                case WindowQuestionType.ConnectionPoints:
+                case WindowQuestionType.GrilleConnectionPoints:
                 {
                     PointList oSelectedPoints = new PointList();
                     AWindow oWindow = oWQT.oW;
@@ -2726,7 +2726,7 @@ namespace WeltaRia.DEC
                     DimensionList oTipToTipDimensions = new DimensionList();
                     // Only a tip-to-tip edit collects its sibling tip-to-tip dimensions from the
                     // same category. Other windowset edits pass an empty list.
-                    if (oWSQT.eType == WindowSetQuestionEnum.TipToTip)
+                    if (oWSQT.eType == WindowSetQuestionEnum.TipToTipDimension)
                     {
                         PropCategoryItem oParentPCI = propControl1.FindParentCategory(oPAI);
                         if (oParentPCI != null)
@@ -2737,7 +2737,7 @@ namespace WeltaRia.DEC
                                 // WindowSetQuestionTag. Items under a nested category are not in
                                 // this list.
                                 WindowSetQuestionTag oItemTag = (WindowSetQuestionTag)oItem.Tag;
-                                if (oItemTag != null && oItemTag.eType == WindowSetQuestionEnum.TipToTip)
+                                if (oItemTag != null && oItemTag.eType == WindowSetQuestionEnum.TipToTipDimension)
                                 {
                                     oTipToTipDimensions.Add(oItemTag.oD);
                                 }
@@ -2783,7 +2783,7 @@ namespace WeltaRia.DEC
                             // and used without a null check, so any item in that category without
                             // such a tag would throw here.
                             WindowGroupQuestionTag oItemTag = (WindowGroupQuestionTag)oItem.Tag;
-                            if (oItemTag.eType == WindowGroupQuestionEnum.DimensionTipToTip)
+                            if (oItemTag.eType == WindowGroupQuestionEnum.TipToTipDimension)
                             {
                                 oTipToTipDimensions.Add(oItemTag.oD);
                             }
@@ -2846,11 +2846,11 @@ namespace WeltaRia.DEC
                             e.Answer = sComment;
                         }
                     }
-                    else if (oWrapTag.oQ.QuestionType == QuestionTypes.Float || oWrapTag.oQ.QuestionType == QuestionTypes.Image)
+                    else if (oWrapTag.oQ.QuestionType == QuestionTypes.FreeNumeric || oWrapTag.oQ.QuestionType == QuestionTypes.FreeText)
                     {
                         bTriggerChange = m_oBusinessLogicWrapping.SetAnswer(oWG, GetMullGroupIndex(oWG.mullWindowGroups, oWrapTag.gMullWindowGroupID), oWrapTag.oQ, e.Answer.ToString(), m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, AnsweredBy.User);
                     }
-                    else if (oWrapTag.oQ.QuestionType == QuestionTypes.String || oWrapTag.oQ.QuestionType == QuestionTypes.RelatedString)
+                    else if (oWrapTag.oQ.QuestionType == QuestionTypes.MultiChoiceNumeric || oWrapTag.oQ.QuestionType == QuestionTypes.MultiChoiceText)
                     {
                         PropListAnswer oListAnswer = e.ListAnswer;
                         // A list edit that has no list answer selected is ignored, and

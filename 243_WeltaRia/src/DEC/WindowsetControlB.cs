@@ -196,7 +196,7 @@ namespace WeltaRia.DEC
                 oPAI.Type = PropAttributeType.StatusButton;
                 oPAI.Values.Add("hey fix me");
                 WindowSetQuestionTag oWSQT;
-                oWSQT.eType = WindowSetQuestionEnum.WindowSetStandardStatus;
+                oWSQT.eType = WindowSetQuestionEnum.StatusStandard;
                 oWSQT.oD = null;
                 oPAI.Tag = oWSQT;
                 propControl1.AddCategoryAttribute(gCategoryID, ref oPAI);
@@ -213,7 +213,7 @@ namespace WeltaRia.DEC
                         oPAI.Values.Add(oS);
                     }
                 }
-                oWSQT.eType = WindowSetQuestionEnum.WindowSetStandard;
+                oWSQT.eType = WindowSetQuestionEnum.ApplyStandard;
                 oWSQT.oD = null;
                 oPAI.Tag = oWSQT;
                 propControl1.AddCategoryAttribute(gCategoryID, ref oPAI);
@@ -250,10 +250,10 @@ namespace WeltaRia.DEC
 			}
 			
 			//category additional
-			if(oWS.KeepGrowVisible || (oWS.Facing != FacingTypes.Neither)) 
+			if(oWS.KeepGrowVisible || (oWS.Facing != FacingTypes.NotSupported)) 
 			{
 				gCategoryID = propControl1.AddCategory(DECResources.Strings.Additional);
-				if( oWS.Facing != FacingTypes.Neither)
+				if( oWS.Facing != FacingTypes.NotSupported)
 				{
 					//FACING
 					PropAttributeItem oPAI = new PropAttributeItem("Facing", oWS.Facing.ToString());
@@ -263,7 +263,7 @@ namespace WeltaRia.DEC
 					oPAI.Values.Add(FacingTypes.Right.ToString());
 					WindowSetQuestionTag oWSQT;
 					oWSQT = new WindowSetQuestionTag();
-					oWSQT.eType = WindowSetQuestionEnum.WindowsetFacing;
+					oWSQT.eType = WindowSetQuestionEnum.Facing;
 					oWSQT.oD = null;
 					oPAI.Tag = oWSQT;
 					propControl1.AddCategoryAttribute(gCategoryID, ref oPAI);
@@ -278,7 +278,7 @@ namespace WeltaRia.DEC
 					oPAI.Values.Add(BusinessLogic.Resources.Strings.GrowAsNeeded);
 					oPAI.Values.Add(BusinessLogic.Resources.Strings.KeepSize);
 					WindowSetQuestionTag oWSQT = new WindowSetQuestionTag();
-					oWSQT.eType = WindowSetQuestionEnum.WindowsetKeepGrow;
+					oWSQT.eType = WindowSetQuestionEnum.Sizing;
 					oWSQT.oD = null;
 					oPAI.Tag = oWSQT;
 					propControl1.AddCategoryAttribute(gCategoryID, ref oPAI);
@@ -305,7 +305,7 @@ namespace WeltaRia.DEC
 				WindowSetQuestionTag oWSQT;
 	
 				oWSQT = new WindowSetQuestionTag();
-				oWSQT.eType = WindowSetQuestionEnum.WindowsetStartX;
+				oWSQT.eType = WindowSetQuestionEnum.StartX;
 				oWSQT.oD = null;
 				oPAI.Tag = oWSQT;
 				oPAI.Locked = CoordsLocked;
@@ -326,7 +326,7 @@ namespace WeltaRia.DEC
 				oPAI.ID = ENDX_QUESTION_ID;
 				oPAI.Type = PropAttributeType.Text;
 				oWSQT = new WindowSetQuestionTag();
-				oWSQT.eType = WindowSetQuestionEnum.WindowsetRight;
+				oWSQT.eType = WindowSetQuestionEnum.EndX;
 				oWSQT.oD = null;
 				oPAI.Tag = oWSQT;
 				oPAI.Locked = bWrongRightOrientation || CoordsLocked;
@@ -337,7 +337,7 @@ namespace WeltaRia.DEC
 				oPAI.ID = STARTY_QUESTION_ID;
 				oPAI.Type = PropAttributeType.Text;
 				oWSQT = new WindowSetQuestionTag();
-				oWSQT.eType = WindowSetQuestionEnum.WindowsetStartY;
+				oWSQT.eType = WindowSetQuestionEnum.StartY;
 				oWSQT.oD = null;
 				oPAI.Tag = oWSQT;
 				oPAI.Locked = CoordsLocked;
@@ -357,7 +357,7 @@ namespace WeltaRia.DEC
 				oPAI.ID = ENDY_QUESTION_ID;
 				oPAI.Type = PropAttributeType.Text;
 				oWSQT = new WindowSetQuestionTag();
-				oWSQT.eType = WindowSetQuestionEnum.WindowsetTop;
+				oWSQT.eType = WindowSetQuestionEnum.EndY;
 				oWSQT.oD = null;
 				oPAI.Tag = oWSQT;
 				oPAI.Locked = bWrongTopOrientation || CoordsLocked;
@@ -379,7 +379,7 @@ namespace WeltaRia.DEC
 					WindowSetQuestionTag oWSQT;
 	
 					oWSQT = new WindowSetQuestionTag();
-					oWSQT.eType = WindowSetQuestionEnum.WindowsetStartX;
+					oWSQT.eType = WindowSetQuestionEnum.StartX;
 					oWSQT.oD = null;
 					oPAI.Tag = oWSQT;
                     // In the older layout StartX can be edited only while its override is True. A
@@ -393,7 +393,7 @@ namespace WeltaRia.DEC
 					oPAI.Values.Add("False");
 					oPAI.Values.Add("True");
 					oWSQT = new WindowSetQuestionTag();
-					oWSQT.eType = WindowSetQuestionEnum.WindowsetStartXOverride;
+					oWSQT.eType = WindowSetQuestionEnum.StartXOverRide;
 					oWSQT.oD = null;
 					oPAI.Tag = oWSQT;
 					propControl1.AddCategoryAttribute(gCategoryID, ref oPAI);
@@ -411,7 +411,7 @@ namespace WeltaRia.DEC
 					WindowSetQuestionTag oWSQT;
 	
 					oWSQT = new WindowSetQuestionTag();
-					oWSQT.eType = WindowSetQuestionEnum.WindowsetStartY;
+					oWSQT.eType = WindowSetQuestionEnum.StartY;
 					oWSQT.oD = null;
 					oPAI.Tag = oWSQT;
                     oPAI.Locked = !oWS.YOffSetOverRide;
@@ -423,7 +423,7 @@ namespace WeltaRia.DEC
 					oPAI.Values.Add("False");
 					oPAI.Values.Add("True");
 					oWSQT = new WindowSetQuestionTag();
-					oWSQT.eType = WindowSetQuestionEnum.WindowsetStartYOverride;
+					oWSQT.eType = WindowSetQuestionEnum.StartYOverRide;
 					oWSQT.oD = null;
 					oPAI.Tag = oWSQT;
 					propControl1.AddCategoryAttribute(gCategoryID, ref oPAI);
@@ -446,7 +446,7 @@ namespace WeltaRia.DEC
 				if(oD.Visible)
 				{
 					WindowSetQuestionTag oWSQT;
-					oWSQT.eType = WindowSetQuestionEnum.WindowsetDimension;
+					oWSQT.eType = WindowSetQuestionEnum.Dimension;
 					oWSQT.oD = oD;
 					AddDimension(gCategoryID, oD, oWSQT); 
 				}
@@ -479,8 +479,8 @@ namespace WeltaRia.DEC
 		}
 
 		/// <summary>
-		/// Builds one derived row per visible calculated dimension of the window set for the given
-		/// measurement type. Read-only rows are tagged TTMeasurementsReadOnly, so OnPropChanged
+		/// Builds one derived row per visible free numeric dimension of the window set for the given
+		/// measurement type. Read-only rows are tagged TipToTipDisplayOnly, so OnPropChanged
 		/// leaves them out of the list it hands to the business logic.
 		/// </summary>
 		private void UpdateTipToTipDimensions(Guid gCategoryID, TipToTipTypes TipToTipType, bool DisplayOnly)
@@ -493,7 +493,7 @@ namespace WeltaRia.DEC
 
 			foreach(Dimension oD in oWS.Dimensions)
 			{
-				if(oD.Visible && (oD.QuestionType == QuestionTypes.Calculation)) 
+				if(oD.Visible && (oD.QuestionType == QuestionTypes.FreeNumeric)) 
 				{
 					alDimensionsFrame.Add(oD);
 				}
@@ -503,12 +503,12 @@ namespace WeltaRia.DEC
 			int iIndexMyDim = 0;
 			foreach(Dimension oD in alDimensionsFrame)
 			{
-				// Each derived row starts as a clone of a visible calculated frame dimension with
+				// Each derived row starts as a clone of a visible free numeric frame dimension with
 				// its answers cleared. Its label is the measurement type name followed by the
 				// frame name, for example a type name plus a space plus the original display name.
 				oDTipToTip = (Dimension)oD.Clone();
 				oDTipToTip.DimensionID = GetMyDimensionID(iIndexMyDim);
-				oDTipToTip.QuestionType = QuestionTypes.Calculation;
+				oDTipToTip.QuestionType = QuestionTypes.FreeNumeric;
 				oDTipToTip.Answers.Clear();
 				oDTipToTip.DisplayName=  AppConfig.TipToTipTypesWrapper.GetName(TipToTipType) + " " + oDTipToTip.DisplayName;
 				// Rows shown only for reference get an empty ID and are locked, so they never
@@ -533,11 +533,11 @@ namespace WeltaRia.DEC
 				WindowSetQuestionTag oWSQT;
 				if(DisplayOnly) 
 				{
-					oWSQT.eType = WindowSetQuestionEnum.TTMeasurementsReadOnly;
+					oWSQT.eType = WindowSetQuestionEnum.TipToTipDisplayOnly;
 				}
 				else 
 				{
-					oWSQT.eType = WindowSetQuestionEnum.TTMeasurements;
+					oWSQT.eType = WindowSetQuestionEnum.TipToTipDimension;
 				}
 				oWSQT.oD = oD;
 				AddTipToTipDimension(gCategoryID, oD, oWSQT); 
@@ -562,7 +562,7 @@ namespace WeltaRia.DEC
 				}
 
 				WindowSetQuestionTag oWSQT;
-				oWSQT.eType = WindowSetQuestionEnum.WindowsetTipToTip;
+				oWSQT.eType = WindowSetQuestionEnum.TipToTip;
 				oWSQT.oD = null;
 				oPAI.Tag = oWSQT;
 				propControl1.AddCategoryAttribute(gCategoryID, ref oPAI);
@@ -585,7 +585,7 @@ namespace WeltaRia.DEC
 
 			switch(oD.QuestionType) 
 			{
-				case QuestionTypes.Enumerated:
+				case QuestionTypes.MultiChoiceNumeric:
 					if(oD.CurrentAnswer == null)
 					{
 						sText = string.Empty;
@@ -661,7 +661,7 @@ namespace WeltaRia.DEC
 					propControl1.AddCategoryAttribute(gCategoryID, ref oPAI);
 
 					break;
-				case QuestionTypes.Calculation:
+				case QuestionTypes.FreeNumeric:
 					// A value of -1 means the dimension is unanswered and is shown blank.
 					if(oD.Value == -1)
 					{
@@ -726,15 +726,15 @@ namespace WeltaRia.DEC
 
 					propControl1.AddCategoryAttribute(gCategoryID, ref oPAI);
 					break;
-				case QuestionTypes.Measurement:
+				case QuestionTypes.FreeText:
 					break;
-				case QuestionTypes.Rule:
+				case QuestionTypes.MultiChoiceText:
 					break;
 			}
 
 			// In a group of more than one window set, height dimensions and those of unknown kind
 			// lock unless custom mulling is on, resizing of stacked units is allowed or the set is
-			// center stacked. oPAI stays null for Measurement and Rule dimensions, which are not
+			// center stacked. oPAI stays null for free text and text list dimensions, which are not
 			// shown.
 			if(oWG.WindowSets.Count > 1)
 			{
@@ -762,7 +762,7 @@ namespace WeltaRia.DEC
 
 			switch(oD.QuestionType) 
 			{
-				case QuestionTypes.Enumerated:
+				case QuestionTypes.MultiChoiceNumeric:
 					if(oD.CurrentAnswer == null)
 					{
 						sText = string.Empty;
@@ -820,7 +820,7 @@ namespace WeltaRia.DEC
 					propControl1.AddCategoryAttribute(gCategoryID, ref oPAI);
 
 					break;
-				case QuestionTypes.Calculation:
+				case QuestionTypes.FreeNumeric:
 					if(oD.Value == -1)
 					{
 						sText = string.Empty;
@@ -870,9 +870,9 @@ namespace WeltaRia.DEC
 
 					propControl1.AddCategoryAttribute(gCategoryID, ref oPAI);
 					break;
-				case QuestionTypes.Measurement:
+				case QuestionTypes.FreeText:
 					break;
-				case QuestionTypes.Rule:
+				case QuestionTypes.MultiChoiceText:
 					break;
 			}
 
@@ -885,7 +885,7 @@ namespace WeltaRia.DEC
 		{
 			PropAttributeItem oP = e.Attribute;
 
-			if(((WindowSetQuestionTag)oP.Tag).eType == WindowSetQuestionEnum.WindowSetStandard)
+			if(((WindowSetQuestionTag)oP.Tag).eType == WindowSetQuestionEnum.ApplyStandard)
 			{	
 				// The standards listed on the button become the dialog's choices. Only OK forwards
 				// the chosen standard through the normal change path.
@@ -929,7 +929,7 @@ namespace WeltaRia.DEC
 					foreach(PropAttributeItem oPproducing in oPC.AttributePropItems)
 					{
 						WindowSetQuestionTag oWSQTTT = (WindowSetQuestionTag)oPproducing.Tag;
-						if(oWSQTTT.eType == WindowSetQuestionEnum.TTMeasurements)
+						if(oWSQTTT.eType == WindowSetQuestionEnum.TipToTipDimension)
 						{
 							alAllTipToTipDimensions.Add(oWSQTTT.oD);
 						}

@@ -112,8 +112,8 @@ namespace WeltaRia.Wrap
             ArrayList oValues = new ArrayList();
             switch (oQ.QuestionType)
             {
-                case QuestionTypes.String:
-                case QuestionTypes.RelatedString:
+                case QuestionTypes.MultiChoiceNumeric:
+                case QuestionTypes.MultiChoiceText:
                     oType = PropAttributeType.List;
                     sAnswer = oQ.CurrentAnswer == null ? string.Empty : oQ.CurrentAnswer.DisplayName;
                     foreach (Answer a in oQ.Answers.GetVisibleAnswers())
@@ -124,10 +124,10 @@ namespace WeltaRia.Wrap
                         oValues.Add(oPLA);
                     }
                     break;
-                case QuestionTypes.Float:
+                case QuestionTypes.FreeNumeric:
                     sAnswer = oQ.CurrentFloatValue == -1 ? string.Empty : oQ.CurrentFloatValue.ToString();
                     break;
-                case QuestionTypes.Image:
+                case QuestionTypes.FreeText:
                     sAnswer = oQ.CurrentStringValue;
                     break;
                 default:
@@ -160,7 +160,7 @@ namespace WeltaRia.Wrap
                     e.Answer = sComment;
                 }
             }
-            else if (oWrapTag.oQ.QuestionType == QuestionTypes.Float || oWrapTag.oQ.QuestionType == QuestionTypes.Image)
+            else if (oWrapTag.oQ.QuestionType == QuestionTypes.FreeNumeric || oWrapTag.oQ.QuestionType == QuestionTypes.FreeText)
             {
                 bTriggerChange = m_oBusinessLogicWrapping.SetAnswer(m_oWG, m_iMullIndex, oWrapTag.oQ, Convert.ToString(e.Answer), m_oNumericDisplayParameters.ConvertMeasurementValues,
                     m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, AnsweredBy.User);

@@ -128,7 +128,7 @@ namespace WeltaRia.DEC
 							if (oDim.Value == -1)
 								return true;
 							break;
-						case QuestionTypes.List:
+						case QuestionTypes.MultiChoiceNumeric:
 							// A list question needs answering when it has no answer or only a
 							// blank one.
 							if (oDim.CurrentAnswer == null ||
