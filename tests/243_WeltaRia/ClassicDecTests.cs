@@ -104,5 +104,18 @@ namespace Suite.Tests
             }
         }
 
+        // The dialog that combines a group's grille bars (132's screens open it) takes the drawing of the group it is given.
+        [Fact]
+        public void TheGrilleBarDialogDrawsTheGroupItIsGiven()
+        {
+            Mock<AWindowGroup> group = new Mock<AWindowGroup> { DefaultValue = DefaultValue.Mock };
+            group.Setup(g => g.ParadigmPlusAppConfig).Returns(new ParadigmPlusAppConfig((string)null));
+            using (CustomGrilleBars dialog = new CustomGrilleBars())
+            {
+                dialog.Initialize(group.Object);
+
+                Assert.Contains(group.Invocations, call => call.Method.Name == "GetPrimeContainers");
+            }
+        }
     }
 }

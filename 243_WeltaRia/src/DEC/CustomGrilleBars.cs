@@ -24,7 +24,8 @@ namespace WeltaRia.DEC
 
             this.ctlDrawControl.Dock = DockStyle.Fill;
             pnlButtons.Dock = DockStyle.Bottom;
-            pnlButtons.Height = 40;
+            // As wide as the form before the buttons are placed, so their right anchors keep them in view.
+            pnlButtons.Size = new System.Drawing.Size(456, 40);
             this.btnOK.Text = "OK";
             this.btnOK.Anchor = AnchorStyles.Top | AnchorStyles.Right;
             this.btnOK.SetBounds(290, 8, 75, 23);
@@ -51,6 +52,7 @@ namespace WeltaRia.DEC
         {
             m_oWindowGroup = windowGroup;
             this.ctlDrawControl.Initialize(windowGroup);
+            this.ctlDrawControl.Update();
         }
 
         private void btnOK_Click(object sender, EventArgs e)
