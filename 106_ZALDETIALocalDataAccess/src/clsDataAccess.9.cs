@@ -810,11 +810,12 @@ namespace ZALDETIA.LocalDataAccess
                 }
                 dr.Close();
 
-                // This lookup uses only pkversion, without the configurator. If another
-                // configurator shares the same number, its row may be the one returned. If nothing
-                // matches, Guid.Empty is returned.
-                strSQL = "SELECT versionid from versions where pkversion = " + iPKVersion.ToString();
-                dr = DBFactory.GetCommand(m_eCenterpointDBType, strSQL, pplusConn).ExecuteReader();
+                // The configurator's own version of that number. If nothing matches, Guid.Empty is
+                // returned.
+                strSQL = "SELECT versionid from versions where pkversion = " + iPKVersion.ToString() + " and ConfiguratorID = @ConfiguratorID";
+                DbCommand oVersionCmd = DBFactory.GetCommand(m_eCenterpointDBType, strSQL, pplusConn);
+                oVersionCmd.Parameters.Add(DBFactory.GetParameter(m_eCenterpointDBType, "@ConfiguratorID", ConfiguratorID));
+                dr = oVersionCmd.ExecuteReader();
 
                 if (dr.Read() && !dr.IsDBNull(0))
                 {

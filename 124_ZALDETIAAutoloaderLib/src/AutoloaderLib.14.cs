@@ -261,6 +261,7 @@ namespace ZALDETIA.AutoloaderLib
                         if (!dir.Exists)
                         {
                             dir.Create();
+                            dir.Refresh();
                             // Setting Attributes replaces every attribute with Hidden, including
                             // the Directory flag reported by the Create call.
                             dir.Attributes = FileAttributes.Hidden;
@@ -272,6 +273,7 @@ namespace ZALDETIA.AutoloaderLib
                         if (!dir.Exists)
                         {
                             dir.Create();
+                            dir.Refresh();
                             dir.Attributes = FileAttributes.Hidden;
                         }
                         dir = null;

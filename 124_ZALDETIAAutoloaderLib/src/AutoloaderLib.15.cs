@@ -48,7 +48,8 @@ namespace ZALDETIA.AutoloaderLib
         public const string AutoloaderConfig = "Autoloader.config";
         public const string AutoloaderEncryptedConfig = "Autoloader.config.enc";
         public const string AutoloaderIPConfig = "AutoloaderIP.config";
-        public const string CONFIGURATOR_ID = "00000000-0000-0000-0000-000000000001";
+        /// <summary>The configurator whose PK the Autoloader keeps current: the local schema's window and door configurator.</summary>
+        public const string CONFIGURATOR_ID = "5d6c1a0e-3b59-4f0e-9a55-0d1b3c7e0001";
         /// <summary>Key of the symmetric cipher that the server uses for the local database password it sends.</summary>
         public const string CENTERPOINT_PASSWORD_KEY = "CenterpointLocalDatabase";
         public const int CHUNK_SIZE = 512 * 1024;

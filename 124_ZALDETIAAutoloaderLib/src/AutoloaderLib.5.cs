@@ -49,8 +49,7 @@ namespace ZALDETIA.AutoloaderLib
                             AddCommandParameter(TmpCmd2, "@PKVersion", TmpEntry.PKVersion);
                             AddCommandParameter(TmpCmd2, "@BrandID", TmpEntry.BrandID);
                             AddCommandParameter(TmpCmd2, "@IsTransformationRelease", TmpEntry.IsTransformationRelease ? 1 : 0);
-                            // The date is stored as text in the current culture's format.
-                            AddCommandParameter(TmpCmd2, "@DateReleased", TmpEntry.DateReleased.ToString());
+                            AddCommandParameter(TmpCmd2, "@DateReleased", TmpEntry.DateReleased);
                             TmpCmd2.ExecuteNonQuery();
                         }
                     }

@@ -330,12 +330,13 @@ namespace ZALDETIA.AutoloaderLib
 
                 case DataProviderType.SQLite:
                     // New=True and Compress=True are legacy SQLite keywords kept in both variants,
-                    // so the two strings differ only in the Password key.
+                    // so the two strings differ only in the Password key. GUIDs are kept as text, as
+                    // GetGuidSyntax writes them and the client's data access reads them.
                     if (dbPassword != null && dbPassword.Length > 0)
                         return "Data Source=" + Path + ";Version=3;New=True;Compress=True;Password=" + dbPassword +
-                            ";";
+                            ";BinaryGUID=False;";
                     else
-                        return "Data Source=" + Path + ";Version=3;New=True;Compress=True;";
+                        return "Data Source=" + Path + ";Version=3;New=True;Compress=True;BinaryGUID=False;";
 
                 case DataProviderType.SQLCE:
                     // Encrypt Database is only requested when a password is given. Both forms cap

@@ -36,6 +36,8 @@ namespace AutoloaderServices
         private static string s_sFolder;
         private static readonly HashSet<string> s_oSessions = new HashSet<string>();
         private static string s_sCallSession;
+        // The call being answered, for a handler that reads a list argument item by item.
+        private static XElement s_oCall;
 
         public static void Main(string[] args)
         {
@@ -57,6 +59,7 @@ namespace AutoloaderServices
             XDocument oRequest = XDocument.Load(oContext.Request.InputStream);
             XElement oCall = oRequest.Root.Element(Soap + "Body").Elements().First();
             string sMethod = oCall.Name.LocalName;
+            s_oCall = oCall;
             XElement oHeader = oRequest.Root.Element(Soap + "Header");
             XElement oSession = oHeader == null ? null : oHeader.Descendants().FirstOrDefault(e => e.Name.LocalName == "SessionID");
             s_sCallSession = oSession == null ? null : oSession.Value;

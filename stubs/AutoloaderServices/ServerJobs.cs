@@ -1,10 +1,15 @@
 // The stand-in's answers to the dealer's server jobs (QuoteService.asmx and the quote calls of SecureServices.asmx): save
 // a quote to the server and download it, order, certify, lead time and booking, the server's messages, the archive
-// restore, the quote search, a project's id and data, a quote's related quotes, the support files and the PK download
-// list. The server keeps what it is sent and answers from it; it decides no business rule: an order, certify, lead time
-// or booking request is accepted, and the answer carries the status it moves the quote to and the quote's own values.
+// restore, the quote search, a project's id and data, a quote's related quotes, the support files, the PK download
+// list and the PK downloads. The server keeps what it is sent and answers from it; it decides no business rule: an order,
+// certify, lead time or booking request is accepted, and the answer carries the status it moves the quote to and the
+// quote's own values.
 // In SERVERFOLDER, optional: pkversions.xml: the PK versions offered (an ArrayOfPKVersionInfo, one PKVersionInfo a
-// version: ConfiguratorID, Version, VersionID, ReleaseDate, PKType, ...). Written here: quotes/QUOTEID/quote.xml: the quote
+// version: ConfiguratorID, Version, VersionID, ReleaseDate, PKType, ...); synchronizedpkbrandversions.xml: each PK version's
+// brands and whether it is a transformation release (a SynchronizedPKBrandVersionInfoList, one SynchronizedPKBrandVersionInfoEntry
+// a brand of a version: ConfiguratorType, PKVersion, BrandID, IsTransformationRelease, DateReleased); pkVERSION/: a PK
+// version held for download (brandversions.xml, its brands as a BrandVersionList, and each brand's zipped files). Written
+// here: quotes/QUOTEID/quote.xml: the quote
 // as the client serializes it, with the quote number (given in the order quotes come in), the time it last changed on
 // the server and its status as the server set them; quotes/QUOTEID/lines/LINEID.zip: each line as the client sent it
 // (zipped serialization); quotes/QUOTEID/imports.txt: the users and machines that downloaded it ("userid machineid" a
@@ -72,6 +77,47 @@ namespace AutoloaderServices
             Handlers.Add("GetServerPKInfo", a => new object[] { "Success", "sXML", Compressed(new XElement("ArrayOfPKVersionInfo",
                 XElement.Parse(ServerData("pkversions.xml", "<ArrayOfPKVersionInfo />")).Elements()
                     .Where(v => new Guid((string)v.Element("ConfiguratorID")) == new Guid(a["ConfiguratorID"]))).ToString()) });
+            // The PK versions' brands and which of them are transformation releases: those of synchronizedpkbrandversions.xml.
+            Handlers.Add("GetCurrentTransformationPKInformation", a => new object[] { "Success", "SerializedSynchronizedPKBrandVersionInfoList",
+                ServerData("synchronizedpkbrandversions.xml", "<SynchronizedPKBrandVersionInfoList />") });
+            // A PK version of a configurator as the client records it: pkversions.xml's entry, with the configurator's version and
+            // working path of configurators.txt; the server keeps no DLL list or dependencies of its own.
+            Handlers.Add("GetVersionID2", a => {
+                XElement oVersion = XElement.Parse(ServerData("pkversions.xml", "<ArrayOfPKVersionInfo />")).Elements().FirstOrDefault(v => (string)v.Element("Version") == a["pkVersion"]);
+                string[] aConfigurator = Lines("configurators.txt").Select(l => l.Split('|')).FirstOrDefault(f => new Guid(f[0]) == new Guid(a["configuratorID"]));
+                if (oVersion == null || aConfigurator == null)
+                    return new object[] { "DataNotFoundInDatabase" };
+                return new object[] { "Success", "VersionXML", new XElement("Version", new XElement("ConfiguratorID", aConfigurator[0]), oVersion.Element("VersionID"),
+                    new XElement("WorkingPath", aConfigurator[4]), new XElement("ConfiguratorVersion", aConfigurator[3]), new XElement("PKVersion", a["pkVersion"]),
+                    oVersion.Elements("PKType"), oVersion.Elements("IncrementalPKType"), oVersion.Elements("LocalDataAccessType"), oVersion.Elements("ReleaseDate")
+                        .Select(d => new XElement("ReleaseDate", ((DateTime)d).ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture)))).ToString(),
+                    "PKDLLListXML", "", "PKDLLVersionsXML", "", "PKDependenciesXML", "" }; });
+            // A PK version's brands (its pkVERSION/brandversions.xml), none kept for a version the server does not hold.
+            Handlers.Add("GetBrandVersions", a => {
+                string sFile = Path.Combine(s_sFolder, "pk" + a["iPKVersion"], "brandversions.xml");
+                return File.Exists(sFile) ? new object[] { "Success", "sBrandVersionsSerial", File.ReadAllText(sFile) } : new object[] { "DataNotFoundInDatabase" }; });
+            // The other packages the PK versions asked for need: each other version their brands' files are in (a brand's
+            // BrandPKVersion), with its version id (pkversions.xml) and those brands.
+            Handlers.Add("GetAllRelatedVersions3", a => {
+                int[] aAsked = s_oCall.Elements(Tns + "PKVersions").Elements().Select(v => int.Parse(v.Value)).ToArray();
+                XElement[] aBrands = aAsked.Select(v => Path.Combine(s_sFolder, "pk" + v, "brandversions.xml")).Where(File.Exists)
+                    .SelectMany(f => XElement.Load(f).Elements("BrandVersion")).Where(b => !aAsked.Contains((int)b.Element("BrandPKVersion"))).ToArray();
+                XElement[] aVersions = XElement.Parse(ServerData("pkversions.xml", "<ArrayOfPKVersionInfo />")).Elements().ToArray();
+                return new object[] { "Success", "VersionIDList", new XElement("PKBrandDependenciesList", aBrands.GroupBy(b => (int)b.Element("BrandPKVersion")).Select(g =>
+                    new XElement("PKBrandDependencies", new XElement("PKVersion", g.Key), new XElement("PKVersionID", aVersions.Where(v => (int)v.Element("Version") == g.Key)
+                        .Select(v => (string)v.Element("VersionID")).FirstOrDefault() ?? Guid.Empty.ToString()),
+                        new XElement("Brands", g.Select(b => (int)b.Element("BrandID")).Distinct().Select(b => new XElement("Brand", b)))))).ToString() }; });
+            // A brand's zipped files of a PK version: pkVERSION/pkVERSION.zip* for the brand of no name, pkVERSION/BRAND/pkVERSION.zip*
+            // for a brand, named as the client asks for them (below its application folder).
+            Handlers.Add("GetServerZippedPKManifest", a => {
+                string sVersion = "pk" + a["pkVersion"], sFolder = Path.Combine(s_sFolder, sVersion, a.ContainsKey("sBrand") ? a["sBrand"] : "");
+                return Directory.Exists(sFolder) ? new object[] { "Success", "serverPKManifest", new XElement("manifest", Directory.GetFiles(sFolder, sVersion + ".zip*")
+                    .Select(f => new XElement("file", new XAttribute("name", "\\" + f.Substring(s_sFolder.Length).Trim('/').Replace('/', '\\')),
+                        new XAttribute("filesize", new FileInfo(f).Length)))).ToString() } : new object[] { "FileNotFound" }; });
+            Func<Dictionary<string, string>, object[]> fnReleaseChunk = Handlers["GetFileChunkNZip"];
+            Handlers["GetFileChunkNZip"] = a => {
+                string[] aPath = a["fileName"].Split(new[] { '\\' }, StringSplitOptions.RemoveEmptyEntries);
+                return aPath.Length > 2 && aPath[1].StartsWith("pk") ? new object[] { File.ReadAllBytes(Path.Combine(s_sFolder, string.Join("/", aPath.Skip(1)))) } : fnReleaseChunk(a); };
             // The quote search (a FieldCollection): the quotes held whose fields have the values asked for, each a row of the
             // quote's ID and the fields asked for with the quote's values.
             Handlers.Add("DoAdvanceSearchBinary2", a => {

@@ -12,7 +12,7 @@ namespace Suite.Tests
     {
         // The local data access as the application object makes it, on a SQLite file that it creates in a new folder
         // (the program builds its paths with backslashes: MONO_IOMAP=all).
-        private static clsDataAccess CreateLocalDataAccess(out string folder)
+        internal static clsDataAccess CreateLocalDataAccess(out string folder)
         {
             folder = Path.Combine(Path.GetTempPath(), "lda" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(folder);

@@ -72,13 +72,19 @@ namespace ZALDETIA.Autoloader
         }
 
         /// <summary>
-        /// Reads the manifest that SetupManifestFiles wrote and sets the update flags from it.
+        /// Reads the manifest that SetupManifestFiles wrote and sets the update flags and the PK version from it.
         /// </summary>
         private void ProcessManifest()
         {
             XmlDocument oManifest = new XmlDocument();
             oManifest.Load(Path.Combine(RootDirectory, "AutoloaderManifest.xml"));
             TraverseManifest(oManifest.DocumentElement);
+            // The PK version the manifest offers, and the server's record of it (its version ID, working path, types, DLL
+            // list and dependencies), which an update of the configurator or the PK installs and records.
+            PKVersion = ProductKnowledgeVersion;
+            if (IsUpdateConfigurator || IsUpdatePK)
+                oAutoloaderLib.GetConfiguratorVersionID(ref ConfiguratorVersionID, ref ConfiguratorPath, ConfiguratorID, ConfiguratorVersion, PKVersion, ref LocalDataAccessType,
+                    ref PKType, ref IncrementalPKType, ref m_oPKDLLInfo, ref m_sPKDLLListXML, ref CompiledDLLType, ref m_lPKDependencies, ref m_dtPKReleaseDate);
         }
 
         /// <summary>
@@ -103,14 +109,17 @@ namespace ZALDETIA.Autoloader
                 GetMissingBrandIDs(MissingBrands), ConfiguratorPath);
         }
 
+        /// <summary>
+        /// The IDs of the brands missing here; null when no list of missing brands is given (the whole version is
+        /// missing), which the library's calls take for all brands.
+        /// </summary>
         private static List<int> GetMissingBrandIDs(BrandVersionList MissingBrands)
         {
+            if (MissingBrands == null)
+                return null;
             List<int> lBrandIDs = new List<int>();
-            if (MissingBrands != null)
-            {
-                foreach (BrandVersion oBrand in MissingBrands)
-                    lBrandIDs.Add(oBrand.BrandID);
-            }
+            foreach (BrandVersion oBrand in MissingBrands)
+                lBrandIDs.Add(oBrand.BrandID);
             return lBrandIDs;
         }
 
