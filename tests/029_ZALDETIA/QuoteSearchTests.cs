@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.Drawing;
 using System.IO;
 using System.Linq;
@@ -10,6 +11,7 @@ using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationPrefs;
 using ZALDETIA.CommonLibrary;
+using ZALDETIA.CommonLibrary.AdvancedSearch;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.GeneralUI;
@@ -29,10 +31,10 @@ namespace Suite.Tests
             }
         }
 
-        // Search > Find quote as the project list opens it for a dealer (on the local data): the quote number typed into its
-        // criteria (a general text row of the search's property control) finds that quote and no other.
-        [Fact]
-        public void FindQuote_ANumberTypedIntoTheCriteria_FindsThatQuote()
+        // Search > Find quote as the project list opens it for a dealer, on the local data holding two quotes (Q-1001
+        // made on 5 March 2020, Q-1002 on 10 June 2021): the test works its criteria (the search's property control) and
+        // clicks Find.
+        static ListViewItem[] FindQuote(Action<QuoteSearch, PropControl, List<Field>> criteria)
         {
             string dir = Path.Combine(Path.GetTempPath(), "qs-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(dir);
@@ -53,25 +55,54 @@ namespace Suite.Tests
             PersonalInfoTag tag;
             tag.gUserID = userID;
             tag.gMachineID = app.User.MachineID;
-            foreach (string number in new[] { "Q-1001", "Q-1002" })
-                Assert.True(sqo.SaveQuote(new clsQuotation(tag) { QuoteNumber = number, QuotationName = "Kitchen " + number, ProjectName = "Smith", ClientID = clientID }, true, true));
+            foreach (var quote in new[] { Tuple.Create("Q-1001", new DateTime(2020, 3, 5)), Tuple.Create("Q-1002", new DateTime(2021, 6, 10)) })
+                Assert.True(sqo.SaveQuote(new clsQuotation(tag) { QuoteNumber = quote.Item1, QuotationName = "Kitchen " + quote.Item1, ProjectName = "Smith", ClientID = clientID, CreationDate = quote.Item2 }, true, true));
 
             using (var form = new FormQuoteSearch(app.DataAccess, app, false, true, true, true, false, false, false))
             {
                 form.Show();
                 QuoteSearch search = form.Controls.Find("ctlQuoteSearch", true).OfType<QuoteSearch>().Single();
-                PropControl criteria = search.GetQuoteOptionsControl();
-                Guid numberRow = search.GetAdvancedSearch().SearchObject.FieldsList.Cast<ZALDETIA.CommonLibrary.AdvancedSearch.Field>().Single(f => f.FieldName == "QuoteNumber").ID;
-                Assert.True(criteria.SelectControl(numberRow));
+                criteria(search, search.GetQuoteOptionsControl(), search.GetAdvancedSearch().SearchObject.FieldsList);
+                search.FindButton.PerformClick();
+                ListViewItem[] found = search.Controls.Find("listView1", true).OfType<ListView>().Single().Items.Cast<ListViewItem>().ToArray();
+                Directory.Delete(dir, true);
+                return found;
+            }
+        }
+
+        static Guid Row(List<Field> fields, string name)
+        {
+            return fields.Single(f => f.FieldName == name).ID;
+        }
+
+        // The quote number typed into the criteria (a general text row) finds that quote and no other.
+        [Fact]
+        public void FindQuote_ANumberTypedIntoTheCriteria_FindsThatQuote()
+        {
+            ListViewItem found = Assert.Single(FindQuote((search, criteria, fields) =>
+            {
+                Assert.True(criteria.SelectControl(Row(fields, "QuoteNumber")));
                 Assert.True(criteria.ActiveComboBox.Visible);
                 criteria.ActiveComboBox.Text = "Q-1001";
-                search.FindButton.PerformClick();
+            }));
+            Assert.Contains("Q-1001", found.SubItems.Cast<ListViewItem.ListViewSubItem>().Select(i => i.Text));
+        }
 
-                ListView results = search.Controls.Find("listView1", true).OfType<ListView>().Single();
-                ListViewItem found = Assert.Single(results.Items.Cast<ListViewItem>());
-                Assert.Contains("Q-1001", found.SubItems.Cast<ListViewItem.ListViewSubItem>().Select(i => i.Text));
-            }
-            Directory.Delete(dir, true);
+        // The creation date row (a date row of the criteria) takes a range from its two date pickers, and the search
+        // finds the quote made within it and not the other.
+        [Fact]
+        public void FindQuote_ACreationDateRangeChosenInTheCriteria_FindsTheQuotesMadeWithinIt()
+        {
+            ListViewItem found = Assert.Single(FindQuote((search, criteria, fields) =>
+            {
+                Assert.True(criteria.SelectControl(Row(fields, "CreationDate")));
+                DateTimePicker[] range = criteria.Controls.OfType<DateTimePicker>().ToArray();
+                Assert.All(range, picker => Assert.True(picker.Visible));
+                range[0].Checked = range[1].Checked = true;
+                range[0].Value = new DateTime(2020, 3, 1);
+                range[1].Value = new DateTime(2020, 3, 31);
+            }));
+            Assert.Contains("Q-1001", found.SubItems.Cast<ListViewItem.ListViewSubItem>().Select(i => i.Text));
         }
 
         // What the quote search form keeps for the user (where it was, maximized or not, the sort column and the
