@@ -757,8 +757,8 @@ namespace ZALDETIA.AdvancedSearch
         /// </summary>
         public virtual void ClearSearchObject()
         {
-            // Clearing removes both the search fields and the last results. The field order lists
-            // are left unchanged.
+            // Clearing empties the search fields' values and removes the last results. The field order
+            // lists are left unchanged.
             m_oSearch.Clear();
             m_oResults.Clear();
         }

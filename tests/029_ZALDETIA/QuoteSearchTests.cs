@@ -88,6 +88,19 @@ namespace Suite.Tests
             Assert.Contains("Q-1001", found.SubItems.Cast<ListViewItem.ListViewSubItem>().Select(i => i.Text));
         }
 
+        // New search empties the criteria and keeps their rows: a number typed after it still finds its quote.
+        [Fact]
+        public void FindQuote_AfterANewSearch_TheCriteriaCanBeFilledAgain()
+        {
+            ListViewItem found = Assert.Single(FindQuote((search, criteria, fields) =>
+            {
+                search.Controls.Find("butNew", true).OfType<Button>().Single().PerformClick();
+                Assert.True(criteria.SelectControl(Row(fields, "QuoteNumber")));
+                criteria.ActiveComboBox.Text = "Q-1001";
+            }));
+            Assert.Contains("Q-1001", found.SubItems.Cast<ListViewItem.ListViewSubItem>().Select(i => i.Text));
+        }
+
         // The creation date row (a date row of the criteria) takes a range from its two date pickers, and the search
         // finds the quote made within it and not the other.
         [Fact]

@@ -51,9 +51,13 @@ namespace ZALDETIA.CommonLibrary.AdvancedSearch
             FieldsList.AddRange(fields);
         }
 
+        /// <summary>
+        /// A new search: each field's value is emptied; the fields stay, as the search screens build their criteria from
+        /// them again.
+        /// </summary>
         public void Clear()
         {
-            FieldsList.Clear();
+            FieldsList.ForEach(f => f.Value = string.Empty);
         }
 
         /// <summary>
