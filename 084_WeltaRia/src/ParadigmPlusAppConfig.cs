@@ -11,23 +11,27 @@ namespace WeltaRia
     /// <summary>
     /// The configurator's application settings. The configuration file is XML whose root holds
     /// one element per setting, named after its property; settings the file leaves out keep
-    /// their defaults, and a missing file leaves every default.
+    /// their defaults, and a missing file leaves every default. It is the file given, or
+    /// ParadigmPlus.config in the folder given (the configurator call gives the configurator's
+    /// folder) or, with none given, in the application's (the configurator's domain's) folder.
     /// </summary>
     public class ParadigmPlusAppConfig
     {
         private string m_sConfigFile;
+        private string m_sUserXML;
 
         public ParadigmPlusAppConfig(string configFile)
+            : this(null, configFile)
         {
-            m_sConfigFile = configFile;
-            Load();
         }
 
-        /// <summary>The window and door configurator's: the settings of the configuration file it was given (the user's XML,
-        /// passed too, changes none of them).</summary>
+        /// <summary>The window and door configurator's: the settings of the configuration file it was given, then the
+        /// configurator name values of the user's XML that name a setting.</summary>
         public ParadigmPlusAppConfig(string userXML, string configFile)
-            : this(configFile)
         {
+            m_sUserXML = userXML;
+            m_sConfigFile = configFile;
+            Load();
         }
 
         /// <summary>A copy of the settings for another brand's data access (059's window and door configurator).</summary>
@@ -46,6 +50,7 @@ namespace WeltaRia
         public void CopyAndAddReferenceBrand(ParadigmPlusAppConfig source, int brandID)
         {
             m_sConfigFile = source.m_sConfigFile;
+            m_sUserXML = source.m_sUserXML;
             foreach (PropertyInfo p in GetType().GetProperties())
                 if (p.CanWrite) p.SetValue(this, p.GetValue(source, null), null);
             PKCacheExclusion = new List<ZALDETIA.CommonLibrary.PKDLLTypes>(source.PKCacheExclusion);
@@ -61,16 +66,25 @@ namespace WeltaRia
 
         private void Load()
         {
-            if (string.IsNullOrEmpty(m_sConfigFile) || !File.Exists(m_sConfigFile)) return;
-            XmlDocument doc = new XmlDocument();
-            doc.Load(m_sConfigFile);
-            foreach (XmlNode node in doc.DocumentElement.ChildNodes)
+            string file = string.IsNullOrEmpty(m_sConfigFile) ? AppDomain.CurrentDomain.BaseDirectory : m_sConfigFile;
+            if (Directory.Exists(file)) file = Path.Combine(file, "ParadigmPlus.config");
+            if (File.Exists(file))
             {
-                PropertyInfo p = GetType().GetProperty(node.Name);
-                TypeConverter tc = p == null || !p.CanWrite ? null : TypeDescriptor.GetConverter(p.PropertyType);
-                if (tc != null && tc.CanConvertFrom(typeof(string)))
-                    p.SetValue(this, tc.ConvertFromInvariantString(node.InnerText.Trim()), null);
+                XmlDocument doc = new XmlDocument();
+                doc.Load(file);
+                foreach (XmlNode node in doc.DocumentElement.ChildNodes)
+                    Set(node.Name, node.InnerText);
             }
+            foreach (ZALDETIA.CommonLibrary.NameValue.clsNameValue setting in new ConfigNameValue(m_sUserXML).ConfiguratorNameValues)
+                Set(setting.Name, setting.Value);
+        }
+
+        private void Set(string name, string value)
+        {
+            PropertyInfo p = GetType().GetProperty(name);
+            TypeConverter tc = p == null || !p.CanWrite ? null : TypeDescriptor.GetConverter(p.PropertyType);
+            if (tc != null && tc.CanConvertFrom(typeof(string)))
+                p.SetValue(this, tc.ConvertFromInvariantString(value.Trim()), null);
         }
 
         [Flags]

@@ -3323,13 +3323,14 @@ namespace WeltaRia
         TipToTipLayer = 14,
         Panel = 15,
         Insert = 16,
-        // a unit that is no sub-unit: one value under both names the parts use
-        None = 18, Normal = None,
-        SubUnit,
+        // A unit that is no sub-unit, under the names the parts use: the value its producers give it (a window's
+        // templates, WindowTemplateCombo, are a sub-unit's only when their type is not NotSpecified).
+        None = NotSpecified, Normal = None,
+        SubUnit = 19,
         Unknown = NotSpecified,
         // Members the business logic names (appended).
         Fixed = 20,
-        NotSubUnit = 21,
+        NotSubUnit = NotSpecified,
         // Members the PK libraries name (appended).
         Frame = 22,
         StileRailDoor = 23,
@@ -3339,10 +3340,12 @@ namespace WeltaRia
         // Members the PK libraries name (appended).
         StileAndRailRail = 2401, Secondary, Bar, ContainingADP, GlassSubUnitType, SubSillPanel, SnRConfigurationPanel,
          SRContinuousIntermediateRail, Glass_Panel, SRIntermediateStile, Wood_Panel, Leaf,
-        // Members the PK libraries name (appended).
-        Light = 2413, stInvalid, kUnHandledEntities, mbrUnspecified, UNDEFINED, suNone, NotApplicable, NotSet,
-         NullSubUnitTypes, unitUndefined, UseActualValue, INVALID, eAdd, UnSet, NoSubUnits, NA, Slider, GrillePanel,
-         Grill, Window, NoSubUnitType, NotDefined, sbNone, un_NA, UNSPECIFIED, DM, seNoSubUnit, NULL, Nothing,
+        // Members the PK libraries name (appended); NotSet, Window, NormalWindow and Unit are the unit itself, which
+        // they walk up to from its sub-units or tell from them.
+        Light = 2413, stInvalid, kUnHandledEntities, mbrUnspecified, UNDEFINED, suNone, NotApplicable, NotSet = NotSpecified,
+         NullSubUnitTypes = 2421, unitUndefined, UseActualValue, INVALID, eAdd, UnSet, NoSubUnits, NA, Slider, GrillePanel,
+         Grill, Window = NotSpecified, NoSubUnitType = 2433, NotDefined, sbNone, un_NA, UNSPECIFIED, DM, seNoSubUnit, NULL,
+         Nothing,
          ePKGlass, SubUnitType_NA, sutUnknown, sutNone, sut_Error, yTComponentsAndHw, UnitSpecific, eNotSet, oNA,
          DSU_NULL, st_None, _Base_,
         // Members the PK libraries name (appended).
@@ -3397,7 +3400,7 @@ namespace WeltaRia
         MullSpace = 2542,
         MulledWindowElement = 2543,
         NoSub = 2544,
-        NormalWindow = 2545,
+        NormalWindow = NotSpecified,
         OverlayStilelock = 2546,
         PanelOne = 2547,
         ParentWindow = 2548,
@@ -3445,7 +3448,7 @@ namespace WeltaRia
         ThruboltsBarLock = 2590,
         TopRail = 2591,
         TransomLite = 2592,
-        Unit = 2593,
+        Unit = NotSpecified,
         VSP_ConfigurationPanel = 2594,
         VSP_ContinuousRail = 2595,
         VSP_Panel = 2596,

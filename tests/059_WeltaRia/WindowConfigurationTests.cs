@@ -8,9 +8,11 @@ using System.Linq;
 using DorroTo.RenderControl;
 using DorroTo.RenderControl.Primes;
 using Microsoft.CSharp;
+using WeltaRia.DECGraphic;
 using Xunit;
 using ZALDETIA.CallOldParadigm;
 using ZALDETIA.CommonLibrary.Quotation;
+using ZALDETIA.User;
 
 namespace Suite.Tests
 {
@@ -207,6 +209,17 @@ namespace WeltaRia.PKLibrary
                 return parameters;
             }
 
+            // The configurator as the quote's call sets it up for the user, in this process (the call's custom use, which takes
+            // a PK of incremental type), with the configurator's settings file in its folder.
+            public dynamic Configurator(clsUser user, string settings)
+            {
+                File.WriteAllText(Path.Combine(m_sRoot, "Configurators", "PP", "PP1", "ParadigmPlus.config"), settings);
+                Settings.Version.IncrementalPKType = 1;
+                var call = new CallConfigurator(Settings.Version, user, Settings.DataAccess, null, Guid.Empty, Settings.Quote, null);
+                call.CenterPointOverridePath = m_sRoot;
+                return call.CreateCustomUseConfiguratorNoDomain(Guid.Empty, 7, null, null);
+            }
+
             public void Dispose()
             {
                 Settings.Dispose();
@@ -270,6 +283,45 @@ namespace WeltaRia.PKLibrary
                 clsLineItem window = Assert.Single(line.LineItems.Cast<clsLineItem>());
                 Assert.Equal("36 x 48 White", window.Description);
                 Assert.Equal(new[] { 36f, 48f }, new[] { window.FrameWidth, window.FrameHeight });
+            }
+        }
+
+        // The call hands the configurator its folder, whose settings file turns the graphic DEC on, and the user's configurator
+        // name values, which name settings too.
+        [Fact]
+        public void TheConfiguratorTakesItsFoldersSettingsAndTheUsersNameValues_AsTheCallHandsThemOn()
+        {
+            using (var install = new Installation())
+            {
+                var user = new clsUser { ConfiguratorSecurityXML = "<security><ConfiguratorNameValues><ConfiguratorNameValue>" +
+                    "<Name>AlternateValuesEnabled</Name><Value>true</Value></ConfiguratorNameValue></ConfiguratorNameValues></security>" };
+                WeltaRia.ParadigmPlusAppConfig config = install.Configurator(user, "<ParadigmPlusAppConfig><UseGraphicDec>true</UseGraphicDec></ParadigmPlusAppConfig>").PPAppConfig;
+
+                Assert.True(config.UseGraphicDec);
+                Assert.True(config.AlternateValuesEnabled);
+            }
+        }
+
+        // The graphic DEC on the group the call's configurator makes: the product's window is a unit (its templates give it no
+        // sub-unit type), which the DEC's unit selection hands to its question list.
+        [Fact]
+        public void TheDecSelectsTheWindowOfAProductConfiguredThroughTheCall()
+        {
+            using (var install = new Installation())
+            {
+                dynamic configurator = install.Configurator(null, "<ParadigmPlusAppConfig/>");
+                var parameters = new WeltaRia.ConfiguratorLineItemMasterParams { LineItemMaster = install.Settings.Line(string.Empty), WindowSetID = 11 };
+                parameters.LineItemMaster.BrandID = 7;
+                Assert.True(configurator.NewLineItemMasterFromWindowSetID(parameters));
+                WeltaRia.AWindowGroup group = configurator.Windowgroup;
+                var dec = new DecGraphicConfiguration(group, false, null, null, false, false, null, default(SpecialOrderStatus), 0, false, 0, false, false,
+                    false, null, null, false, new ZALDETIA.CommonLibrary.PerformanceData.ConfigurationSessionPerformanceInfo());
+
+                using (FormMain form = new FormMain(dec, configurator.ConfigAppObject, null))
+                {
+                    var questions = (QuestionGroupPropListControl)form.Controls.Find("questionGroupPropListControl1", true).Single();
+                    Assert.Equal(new[] { group.WindowSets[0].Windows[0].ID }, questions.SelectedWindows);
+                }
             }
         }
 
