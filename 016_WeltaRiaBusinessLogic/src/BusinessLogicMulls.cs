@@ -38,13 +38,14 @@ namespace WeltaRia.BusinessLogic
 
         /// <summary>
         /// The library's alternate value and additional attributes of a mull question over the mulls (of their
-        /// mull value when question is null), as BusinessLogicWrapping gives them for wrapping; null when the
-        /// configuration turns alternate values off.
+        /// mull value when question is null), as BusinessLogicWrapping gives them for wrapping; empty when the
+        /// configuration turns alternate values off (as BusinessLogicQandA's mull alternate attribute), so the
+        /// property list shows the attribute itself.
         /// </summary>
         public static string GetAlternateAttributes(ExtensibleMullQuestion question, string attribute, MullList mulls, out AdditionalAttribute[] attributes, AWindowGroup windowGroup, ParadigmPlusAppConfig config)
         {
             attributes = null;
-            if (!config.AlternateValuesEnabled) return null;
+            if (!config.AlternateValuesEnabled) return string.Empty;
             if (question == null) return windowGroup.LibraryObject.GetMullCommonValueAttributeValue(attribute, mulls);
             attributes = windowGroup.LibraryObject.GetMullCommonQuestionAdditionalAttributes(mulls, question);
             return windowGroup.LibraryObject.GetMullCommonQuestionAttributeValue(attribute, mulls, question);
