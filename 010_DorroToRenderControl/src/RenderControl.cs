@@ -1671,7 +1671,7 @@ namespace DorroTo.RenderControl
                             theDXFDrawer.ExportPolylineAsLineArcs = this.bExportPolylineAsLineArcs;
                             string asm = "";
                             asm = typeof(RenderControl).Assembly.Location;
-                            asm = asm.Substring(0, asm.LastIndexOf("\\")); // asm is local rendering project directory
+                            asm = System.IO.Path.GetDirectoryName(asm); // asm is local rendering project directory
 
                             if (this.sDragDropTempFileName.Length <= 0)
                             {

@@ -995,9 +995,8 @@ public LineItemOptionsDataAccess(string centerpointOrFENMEROConnectionString, st
             {
                 //load various class level variables
                 m_sAppPath = typeof(LineItemOptionsDataAccess).Assembly.Location;
-                // The log folder is the folder holding this assembly. The text following the last
-                // backslash is the file name, which is dropped.
-                m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf("\\"));
+                // The log folder is the folder holding this assembly; the file name is dropped.
+                m_sAppPath = System.IO.Path.GetDirectoryName(m_sAppPath);
 
                 m_oErrorLog = new LogUtility(m_sAppPath, ERROR_LOG_FILE, false);
             }

@@ -87,7 +87,7 @@ namespace FileUtilities
 			if (string.IsNullOrEmpty(LoggingDirectory))
 			{
 				m_sLoggingFile = typeof(FileTransferProtocol).Assembly.Location;
-				m_sLoggingFile = m_sLoggingFile.Substring(0, m_sLoggingFile.LastIndexOf("\\"));
+				m_sLoggingFile = System.IO.Path.GetDirectoryName(m_sLoggingFile);
 				dirInfo = new DirectoryInfo(m_sLoggingFile + "\\FTPLogging");
 			}
 			else

@@ -37,8 +37,7 @@ namespace MultiSite
         {
             if(m_sAppPath == null || m_sAppPath.Length == 0){
                 m_sAppPath = typeof(SyncThreadQueue).Assembly.Location;
-                int i = m_sAppPath.LastIndexOf("\\");
-                m_sAppPath = m_sAppPath.Substring(0, i);
+                m_sAppPath = System.IO.Path.GetDirectoryName(m_sAppPath);
             }
 
             string configFilePath = m_sAppPath + "\\setup.config";

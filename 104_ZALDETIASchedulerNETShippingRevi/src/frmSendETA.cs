@@ -476,7 +476,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
             //save file
             string str_ExePath = typeof(frmSendETA).Assembly.Location;
-            str_ExePath = str_ExePath.Substring(0, str_ExePath.LastIndexOf("\\"));
+            str_ExePath = System.IO.Path.GetDirectoryName(str_ExePath);
             // The GUID file name is parsed back into the queue entry's ID in SendDocument, so it
             // must stay a bare GUID with an ".xml" extension.
             string FileName = Guid.NewGuid().ToString();

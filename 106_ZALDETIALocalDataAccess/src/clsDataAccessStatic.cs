@@ -985,9 +985,9 @@ namespace ZALDETIA.LocalDataAccess
                 if (string.IsNullOrEmpty(rootlocalDbPath))
                 {
                     // With no root path given, the folder holding the configuration assembly is
-                    // used, found by cutting at the last backslash.
+                    // used.
                     rootlocalDbPath = typeof(clsApplicationConfiguration).Assembly.Location;
-                    rootlocalDbPath = rootlocalDbPath.Substring(0, rootlocalDbPath.LastIndexOf("\\"));
+                    rootlocalDbPath = System.IO.Path.GetDirectoryName(rootlocalDbPath);
                 }
 
                 sqlToAccessDbRelativePath = SQLToAccessHelper.UpdateFileNameAndExtensionForSqlToAccessRelativePath(sqlToAccessDbRelativePath, rootlocalDbPath);

@@ -88,9 +88,8 @@ namespace ZALDETIA.CommonLibrary
             {
                 sFileLocation = m_sAssemblyPath;
 
-                // The file name is cut off at the last backslash. A path that has no backslash
-                // makes LastIndexOf return -1, and Substring then throws.
-                sFileLocation = sFileLocation.Substring(0, sFileLocation.LastIndexOf("\\"));
+                // The file name is cut off, leaving the assembly's folder.
+                sFileLocation = System.IO.Path.GetDirectoryName(sFileLocation);
                 sFileLocation += "\\AttributeDisplaySettings.xml";
             }
 
@@ -256,7 +255,7 @@ namespace ZALDETIA.CommonLibrary
             {
                 sFileLocation = m_sAssemblyPath;
 
-                sFileLocation = sFileLocation.Substring(0, sFileLocation.LastIndexOf("\\"));
+                sFileLocation = System.IO.Path.GetDirectoryName(sFileLocation);
                 sFileLocation += "\\AttributeDisplaySettings.xml";
             }
 

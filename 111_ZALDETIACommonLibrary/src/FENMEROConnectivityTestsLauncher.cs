@@ -37,7 +37,7 @@ namespace ZALDETIA.CommonLibrary
 
                 // load the FENMEROConnectivityTests DLL
                 var dllLocation = Assembly.GetCallingAssembly().Location;
-                var assemblyFolder = dllLocation.Substring(0, dllLocation.LastIndexOf("\\"));
+                var assemblyFolder = System.IO.Path.GetDirectoryName(dllLocation);
                 var myAssembly = Assembly.LoadFile(assemblyFolder + "\\" + "FENMEROConnectivityTests.dll");
 
                 // call the TryPromptToRunTests method in the CenterPoint FENMERO Connectivity tests

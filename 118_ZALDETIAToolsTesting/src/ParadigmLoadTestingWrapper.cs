@@ -94,10 +94,9 @@ namespace ZALDETIA.Tools.Testing
 			else
 			{
 				// With no path given, the folder of this assembly is used.
-				// "C:\Tools\ParadigmLoadTest.dll" becomes "C:\Tools". The path must contain a
-				// backslash.
+				// "C:\Tools\ParadigmLoadTest.dll" becomes "C:\Tools".
 				m_sAppPath = typeof(ParadigmLoadTestingWrapper).Assembly.Location;
-				m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf("\\"));
+				m_sAppPath = System.IO.Path.GetDirectoryName(m_sAppPath);
 			}
 
 			//Define all the base so we don't have to have 100's of functions in this class for each one.

@@ -173,9 +173,8 @@ public partial class RemoteDataAccessSQL : ARemoteDataAccessSQL
                 if (AppConfig.EnableConfiguratorPreferencesHashcodeLogging)
                 {
                     string location = Assembly.GetExecutingAssembly().Location;
-                    // Log files are written to the folder that holds this assembly. The path is
-                    // cut at the last backslash.
-                    location = location.Substring(0, location.LastIndexOf("\\"));
+                    // Log files are written to the folder that holds this assembly.
+                    location = System.IO.Path.GetDirectoryName(location);
                     var logUtility = new LogUtility(location, "GlobalChangeError.log", false, 14);
                     logUtility.PostMessage($"In RemoteDataAccessSQL.GetPreferencesGlobalChangesTranslation(), sConfigList='{sConfigList}'.");
                 }
@@ -207,7 +206,7 @@ public partial class RemoteDataAccessSQL : ARemoteDataAccessSQL
             else if (AppConfig.EnableConfiguratorPreferencesHashcodeLogging)
             {
                 string location = Assembly.GetExecutingAssembly().Location;
-                location = location.Substring(0, location.LastIndexOf("\\"));
+                location = System.IO.Path.GetDirectoryName(location);
                 var logUtility = new LogUtility(location, "GlobalChangeError.log", false, 14);
                 logUtility.PostMessage("In RemoteDataAccessSQL.GetPreferencesGlobalChangesTranslation(), the configurator length is zero.");
             }

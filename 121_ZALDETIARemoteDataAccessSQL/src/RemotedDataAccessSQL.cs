@@ -54,7 +54,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
             m_oActiveRemotingConfig = activeRemotingConfig;
             m_sAppPath = typeof(RemotedDataAccessSQL).Assembly.Location;
-            m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf("\\"));
+            m_sAppPath = System.IO.Path.GetDirectoryName(m_sAppPath);
 
             m_gKeyIndentifier = Guid.NewGuid();
             m_oAsymmetricEncryption = new AsymmetricServerAndClientKeys(new AsymmetricKeyContainer());

@@ -866,9 +866,8 @@ namespace WeltaRia
             string discountsData = null;
             // find the assembly path for the user control.
             string asmPath = typeof(baseMainControl).Assembly.Location;
-            // Keeps only the folder of the assembly, dropping the file name after the last
-            // backslash.
-            asmPath = asmPath.Substring(0, asmPath.LastIndexOf(@"\"));
+            // Keeps only the folder of the assembly, dropping the file name.
+            asmPath = System.IO.Path.GetDirectoryName(asmPath);
             if ((appObject != null))
             {
                 if (!string.IsNullOrEmpty(appObject.AppConfig.DebugAppPath))

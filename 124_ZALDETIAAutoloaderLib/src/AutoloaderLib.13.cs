@@ -37,8 +37,8 @@ namespace ZALDETIA.AutoloaderLib
 		{
 			bool retVal = false;
 
-			// if Win98 or if there is no disk info, then just assume we are fine since we have no way to determine if we're really out of disk space
-			if (machineInfo.OSName.IndexOf("98") > 0 || machineInfo.LogicalDisks.Count == 0)
+			// if Win98 or if there is no disk info for the processing drive, then just assume we are fine since we have no way to determine if we're really out of disk space
+			if (machineInfo.OSName.IndexOf("98") > 0 || !machineInfo.LogicalDisks.Exists(d => d.LogicalDiskName == RootDirectory.Substring(0, 2)))
 			{
 				return true;
 			}
@@ -107,9 +107,7 @@ namespace ZALDETIA.AutoloaderLib
 						// assume the user has enough disk space
 						retVal = true;
 					}
-					// Only the first disk whose name matches the processing drive is checked. If
-					// no disk matches, retVal stays false and the method reports a shortage with 0
-					// MB.
+					// Only the first disk whose name matches the processing drive is checked.
 					break; // break from the loop since we're done
 				}
 			}

@@ -53,8 +53,8 @@ namespace ZALDETIA.TELDATORCore
             string sExePath;
 
             sExePath = System.Reflection.Assembly.GetExecutingAssembly().Location;
-            // The path is cut at the last backslash to keep only the folder holding this assembly.
-            sExePath = sExePath.Substring(0, sExePath.LastIndexOf("\\"));
+            // Keeps only the folder holding this assembly.
+            sExePath = System.IO.Path.GetDirectoryName(sExePath);
             sFullPath = sExePath + @"\" + sFileName;
             if (File.Exists(sFullPath))
             {

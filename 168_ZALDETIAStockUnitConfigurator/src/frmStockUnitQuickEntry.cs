@@ -127,7 +127,7 @@ namespace ZALDETIA.StockUnitConfigurator
                 {
                     // This strips the file name from the assembly location, so "C:\App\Lib.dll"
                     // gives "C:\App" with no trailing backslash.
-                    sPath = asm.Location.Substring(0, asm.Location.LastIndexOf(@"\"));
+                    sPath = System.IO.Path.GetDirectoryName(asm.Location);
                 }
 
                 SKUDataAccess.Initialize(sPath, AppObject.AppConfig);

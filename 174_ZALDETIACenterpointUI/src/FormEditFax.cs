@@ -904,7 +904,7 @@ namespace ZALDETIA.CenterpointUI
                 String LocalizedFileName = System.Reflection.Assembly.GetAssembly(typeof(FormEditFax)).Location;
                 // The PDF is named after the quote in the "fax" folder beside the assembly. For
                 // example C:\App\fax\Acme_1001.pdf for quote "Acme" number 1001.
-                LocalizedFileName = LocalizedFileName.Substring(0, LocalizedFileName.LastIndexOf("\\")) + "\\fax\\" + FileSystemHelper.CreateSafeFileSystemName(m_oQuote.QuotationName) + "_" + m_oQuote.QuoteNumber + ".pdf";
+                LocalizedFileName = System.IO.Path.GetDirectoryName(LocalizedFileName) + "\\fax\\" + FileSystemHelper.CreateSafeFileSystemName(m_oQuote.QuotationName) + "_" + m_oQuote.QuoteNumber + ".pdf";
                 CreateFaxData(true, LocalizedFileName);
 
                 bool MailWindowCreatedForUser;
@@ -1898,10 +1898,10 @@ namespace ZALDETIA.CenterpointUI
             if (LocalizedReportEmailing)
                 path = FileName;
             else
-                path = path.Substring(0, path.LastIndexOf("\\")) + "\\fax\\" + fileName.ToString();
+                path = System.IO.Path.GetDirectoryName(path) + "\\fax\\" + fileName.ToString();
 
             tempPathAndFile = System.Reflection.Assembly.GetAssembly(typeof(FormEditFax)).Location;
-            tempPathAndFile = tempPathAndFile.Substring(0, tempPathAndFile.LastIndexOf("\\")) + "\\fax\\";
+            tempPathAndFile = System.IO.Path.GetDirectoryName(tempPathAndFile) + "\\fax\\";
             // The folder must exist before export, because both the temporary file and the local
             // PDF name built in butSubmit_Click point into it.
             if (System.IO.Directory.Exists(tempPathAndFile) == false)

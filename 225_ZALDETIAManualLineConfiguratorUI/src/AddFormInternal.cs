@@ -101,7 +101,7 @@ namespace ZALDETIA.ManualLineConfigurator.UI
 
             //get the path of the application
             sAppPath = typeof(AddForm).Assembly.Location;
-            sAppPath = sAppPath.Substring(0, sAppPath.LastIndexOf("\\"));
+            sAppPath = System.IO.Path.GetDirectoryName(sAppPath);
             m_oQuote = Quote;
             m_oLineItemMaster = LineItemMaster;
             gConfiguratorID = ConfiguratorID;

@@ -34,7 +34,7 @@ namespace MultiSite
             if (m_sAppPath == null || m_sAppPath.Length == 0)
             {
                 m_sAppPath = typeof(Configuration).Assembly.Location;
-                m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf("\\"));
+                m_sAppPath = System.IO.Path.GetDirectoryName(m_sAppPath);
             }
 
             string sFile = m_sAppPath + "\\" + "Global.config";
@@ -638,7 +638,7 @@ namespace MultiSite
             if (m_sAppPath == null || m_sAppPath.Length == 0)
             {
                 m_sAppPath = typeof(RemotingClient).Assembly.Location;
-                m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf("\\"));
+                m_sAppPath = System.IO.Path.GetDirectoryName(m_sAppPath);
             }
 
             string sFile = m_sAppPath + "\\" + "RemotingClient.config";
@@ -846,7 +846,7 @@ namespace MultiSite
             if (m_sAppPath == null || m_sAppPath.Length == 0)
             {
                 m_sAppPath = typeof(RemotingServer).Assembly.Location;
-                m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf("\\"));
+                m_sAppPath = System.IO.Path.GetDirectoryName(m_sAppPath);
             }
 
             string sFile = m_sAppPath + "\\" + "RemotingServer.config";

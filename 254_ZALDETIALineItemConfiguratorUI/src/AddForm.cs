@@ -85,7 +85,7 @@ namespace ZALDETIA.LineItemConfigurator.UI
             sAppPath = typeof(AddForm).Assembly.Location;
             // Keeps only the directory holding the assembly, which is where ProductCodes.xml is
             // looked up.
-            sAppPath = sAppPath.Substring(0, sAppPath.LastIndexOf("\\"));
+            sAppPath = System.IO.Path.GetDirectoryName(sAppPath);
             oLineItemMaster = LineItemMaster;
             m_oQuote = Quote;
             bLeadTimeVisible = LeadTimeVisible;

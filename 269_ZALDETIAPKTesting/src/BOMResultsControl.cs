@@ -55,9 +55,8 @@ namespace ZALDETIA.PKTesting
 
 			// we need to use a reflection-based techinque to get the path to this assembly
 			sAppPath = typeof(BOMResultsControl).Assembly.Location ;
-			// Keeps only the folder part of the assembly path. A path with no backslash makes
-			// LastIndexOf return -1, and Substring then throws.
-			sAppPath = sAppPath.Substring(0, sAppPath.LastIndexOf("\\"));
+			// Keeps only the folder part of the assembly path.
+			sAppPath = System.IO.Path.GetDirectoryName(sAppPath);
 			bomControl1.ShowOverride = false;
 			bomControl2.ShowOverride = false;
 		}

@@ -1,5 +1,8 @@
 using System;
+using System.Diagnostics;
+using System.Threading;
 using WeltaRia;
+using ZALDETIA.CallOldParadigm;
 using Xunit;
 
 namespace Suite.Tests
@@ -23,6 +26,42 @@ namespace Suite.Tests
                 Assert.Equal("Custom trim", copy.LineItemMaster.Description);
                 Assert.Equal(8, copy.LineItemMaster.ItemID);
                 Assert.Equal(copy.LineItemMaster.UnitConfiguration.Length, copy.LineItemMaster.UnitConfigurationHashCheckDigit);
+            }
+        }
+
+        private static string Run(string program, string arguments)
+        {
+            using (var run = Process.Start(new ProcessStartInfo(program, arguments) { UseShellExecute = false, RedirectStandardOutput = true }))
+            {
+                string output = run.StandardOutput.ReadToEnd();
+                run.WaitForExit();
+                return output.Trim();
+            }
+        }
+
+        // The quote adds a custom line: the configurator call opens the line item window in the configurator's own domain
+        // (its form looks its product codes up in its assembly's folder, whose path has no backslash under Mono), and the
+        // user cancels it, as the display's user clicks its Cancel button.
+        [Fact]
+        public void ANewCustomLine_OpensTheLineItemWindow_WhichTheUserCancels()
+        {
+            using (var settings = new LineConfiguratorSettings(new Guid("5d6c1a0e-3b59-4f0e-9a55-0d1b3c7e0302")))
+            {
+                bool opened = false, returned = false;
+                var user = new Thread(() =>
+                {
+                    while (!returned && !(opened = Run("xdotool", "search --name \"^Custom line item$\"") != string.Empty))
+                        Thread.Sleep(500);
+                    if (opened)
+                        Run("xdotool", "mousemove --window " + Run("xdotool", "search --name \"^Cancel$\"").Split('\n')[0] + " 5 8 click 1");
+                });
+                user.Start();
+                var add = new CallConfiguratorNewParams { LineItemMaster = settings.Line(string.Empty) };
+
+                Assert.False(settings.Call.NewLineItemMasterSingle(add));
+                returned = true;
+                user.Join();
+                Assert.True(opened, add.ErrorMessage);
             }
         }
     }

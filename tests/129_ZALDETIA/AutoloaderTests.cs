@@ -117,6 +117,21 @@ namespace Suite.Tests
             finally { Directory.Delete(sFolder, true); }
         }
 
+        // An interactive run checks the free space of its installation's drive before it updates. Under Mono no disk can be
+        // queried (no WMI), so the run has no information on that drive and goes on without the low space warning.
+        [Fact]
+        public void WithoutInformationOnItsDrive_TheRunHasEnoughDiskSpace()
+        {
+            string sFolder = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "autoloader-" + Guid.NewGuid().ToString("N"))).FullName;
+            try
+            {
+                var oLib = new ZALDETIA.AutoloaderLib.AutoloaderLib(sFolder);
+                string sWarning = ZALDETIA.AutoloaderLib.Resources.Strings.LowSpaceWarning;
+                Assert.True(oLib.IsEnoughDiskSpace(oLib.GetMachineInformation(), ref sWarning), sWarning);
+            }
+            finally { Directory.Delete(sFolder, true); }
+        }
+
         [Fact]
         public void ExitsWithOneWithoutItsConfiguration()
         {

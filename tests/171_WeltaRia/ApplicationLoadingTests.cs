@@ -38,5 +38,25 @@ namespace Suite.Tests
             ApplicationLoading.CloseForm();
             Assert.NotNull(WaitFor(() => splash.IsDisposed ? splash : null));
         }
+
+        // A login that failed for the network offers the connectivity tests: the splash screen's launcher loads them from
+        // the folder of the calling assembly (whose path has no backslash under Mono), and they ask the user, who answers No.
+        [Fact]
+        public void AfterANetworkFailure_TheConnectivityTestsAreOffered()
+        {
+            bool asked = false;
+            using (var user = new System.Windows.Forms.Timer { Interval = 200 })
+            {
+                user.Tick += (s, e) =>
+                {
+                    Form question = Application.OpenForms.Cast<Form>().FirstOrDefault(f => f.Text == "Centerpoint");
+                    asked |= question != null;
+                    question?.Controls.OfType<Button>().First(b => b.Text.Replace("&", "") == "No").PerformClick();
+                };
+                user.Start();
+                WeltaRia.SplashScreen.FENMEROConnectivityTestsLauncher.TryPromptToRunTests("Centerpoint", "dealer", "s3cret", true);
+            }
+            Assert.True(asked);
+        }
     }
 }

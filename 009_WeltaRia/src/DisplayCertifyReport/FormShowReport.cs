@@ -225,7 +225,7 @@ namespace WeltaRia.DisplayCertifyReport
                     // concurrent or repeated runs never overwrite each other's export. When
                     // encryption is configured, ".enc" is added to the name so the writer and the
                     // report read the same path.
-                    sTempXML = AssemblyPath.Substring(0,AssemblyPath.LastIndexOf("\\")) + "\\" + Guid.NewGuid().ToString() + ".xml";
+                    sTempXML = System.IO.Path.GetDirectoryName(AssemblyPath) + "\\" + Guid.NewGuid().ToString() + ".xml";
                     if (oAppObject.AppConfig.EncryptReportingXMLFile)
                         sTempXML += ".enc";
 

@@ -56,7 +56,7 @@ namespace WeltaRia.SpecialOrder
                 string sTemplateReportFullPath = typMyType.Assembly.Location;
                 // The template is expected next to the assembly. For example, ...\Bin\X.dll
                 // becomes ...\Bin\RptSpecialOrderListPrint.rpx.
-                sTemplateReportFullPath = sTemplateReportFullPath.Substring(0, sTemplateReportFullPath.LastIndexOf("\\")) + "\\" + "RptSpecialOrderListPrint.rpx";
+                sTemplateReportFullPath = System.IO.Path.GetDirectoryName(sTemplateReportFullPath) + "\\" + "RptSpecialOrderListPrint.rpx";
 
                 // Overriding this for our debug environment
                 if (appObj != null && !string.IsNullOrEmpty(appObj.AppConfig.DebugAppPath))

@@ -304,9 +304,8 @@ namespace WeltaRia
 		protected void ModfifyPkErrorXML(bool bData)
 		{
 			string sDArcXML = typeof(WindowAndDoorConfigurator).Assembly.Location;
-			// PKError.config is looked for beside the assembly, and the path is cut at the last
-			// backslash.
-			sDArcXML = sDArcXML.Substring(0, sDArcXML.LastIndexOf("\\")) + "\\PKError.config";
+			// PKError.config is looked for beside the assembly.
+			sDArcXML = System.IO.Path.GetDirectoryName(sDArcXML) + "\\PKError.config";
 
 			try
 			{

@@ -238,7 +238,7 @@ namespace WeltaRia.SpecialOrder
 			sPath = typeof(FormSpecialOrder).Assembly.Location;
 			// The image folder is taken relative to the assembly's own folder, so XPOverride.ico
 			// must be shipped in an Images subfolder next to the DLL.
-			this.sRootDir = sPath.Substring(0, sPath.LastIndexOf("\\"));
+			this.sRootDir = System.IO.Path.GetDirectoryName(sPath);
 			this.sRootDir += "\\Images\\";
 
 			this.m_imgHaveSpecialDrawing = Image.FromFile(this.sRootDir + "XPOverride.ico");

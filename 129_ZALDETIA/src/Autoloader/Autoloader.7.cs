@@ -855,7 +855,7 @@ namespace ZALDETIA.Autoloader
             {
                 // Falls back to the folder of the assembly when RootDirectory is empty or missing.
                 strInstallDir = typeof(Autoloader).Assembly.Location;
-                strInstallDir = strInstallDir.Substring(0, strInstallDir.LastIndexOf('\\'));
+                strInstallDir = System.IO.Path.GetDirectoryName(strInstallDir);
             }
 
             bool bRet = true;

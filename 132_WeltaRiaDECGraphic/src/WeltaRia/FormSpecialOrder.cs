@@ -99,12 +99,11 @@ namespace WeltaRia
 			//
 			string Drive = typeof(FormSpecialOrder).Assembly.Location;
 			// Strips the file name and then three more folders from the assembly path, and appends
-			// Images. For example, "D:\p\a\b\c\x.dll" gives "D:\p\Images\". A path with fewer than
-			// four backslashes makes Substring throw.
-			m_sRootDir = Drive.Substring(0, Drive.LastIndexOf("\\"));
-			m_sRootDir = m_sRootDir.Substring(0, m_sRootDir.LastIndexOf("\\"));
-			m_sRootDir = m_sRootDir.Substring(0, m_sRootDir.LastIndexOf("\\"));
-			m_sRootDir = m_sRootDir.Substring(0, m_sRootDir.LastIndexOf("\\"));
+			// Images. For example, "D:\p\a\b\c\x.dll" gives "D:\p\Images\".
+			m_sRootDir = System.IO.Path.GetDirectoryName(Drive);
+			m_sRootDir = System.IO.Path.GetDirectoryName(m_sRootDir);
+			m_sRootDir = System.IO.Path.GetDirectoryName(m_sRootDir);
+			m_sRootDir = System.IO.Path.GetDirectoryName(m_sRootDir);
 
 			m_sRootDir+="\\Images\\";
 

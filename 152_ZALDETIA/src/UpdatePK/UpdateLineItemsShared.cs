@@ -439,9 +439,8 @@ namespace ZALDETIA.UpdatePK
                     string sDiscountXML = null;
 
                     string sPath = typeof(UpdateLineItemsShared).Assembly.Location;
-                    // Strips the file name from the assembly path, keeping the folder and assuming
-                    // a backslash separator.
-                    sPath = sPath.Substring(0, sPath.LastIndexOf("\\"));
+                    // Strips the file name from the assembly path, keeping the folder.
+                    sPath = System.IO.Path.GetDirectoryName(sPath);
 
                     if (!string.IsNullOrEmpty(appObject.AppConfig.DebugAppPath))
                         sPath = appObject.AppConfig.DebugAppPath;

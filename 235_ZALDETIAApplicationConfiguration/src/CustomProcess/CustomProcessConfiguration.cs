@@ -120,9 +120,8 @@ namespace ZALDETIA.ApplicationConfiguration.CustomProcess
 			if (sOverRidePath == null)	//Try to find the config file in the service directory
 			{
 				string sAssemblyLoc = typeof(CustomProcessConfiguration).Assembly.Location;
-				// Keeps the text before the last backslash, which is the assembly's folder. For
-				// example C:\svc\App.dll becomes C:\svc.
-				sAssemblyLoc = sAssemblyLoc.Substring(0, sAssemblyLoc.LastIndexOf("\\"));
+				// Keeps the assembly's folder, for example C:\svc from C:\svc\App.dll.
+				sAssemblyLoc = System.IO.Path.GetDirectoryName(sAssemblyLoc);
 
 				encFile = sAssemblyLoc + "\\CustomProcess.config.enc";
 			}

@@ -52,7 +52,7 @@ namespace WeltaRia.DEC
 			string sDir = typeof(WindowQuestionHelp).Assembly.Location;
 			// Images are looked up in a folder beside the assembly's folder. For example, an
 			// assembly at ...\bin\X.dll gives ...\bin\..\Images\.
-			m_sRootDir = sDir.Substring(0, sDir.LastIndexOf("\\"));
+			m_sRootDir = System.IO.Path.GetDirectoryName(sDir);
 			m_sRootDir += @"\..\Images\";
 			
 		}

@@ -257,7 +257,7 @@ namespace WeltaRia.DEC
 			string sPath = typeof(SGHelper).Assembly.Location;
 			// The DXF bytes are written next to the executing assembly as tmp.dat and read back as
 			// text. Each call overwrites the file left by the previous call.
-			sPath = sPath.Substring(0, sPath.LastIndexOf("\\")) + "\\tmp.dat";
+			sPath = System.IO.Path.GetDirectoryName(sPath) + "\\tmp.dat";
 			StreamReader MyReader = null;
 			StreamWriter MyWriter = File.CreateText(sPath);
 

@@ -168,7 +168,7 @@ namespace ZALDETIA.ApplicationObject
                                 // The log file is written next to this assembly, keeping 14 of
                                 // whatever unit LogUtility uses for its fourth argument.
                                 string logDirPath = typeof(LocalSynchronizationBusinessLogic).Assembly.Location;
-                                logDirPath = logDirPath.Substring(0, logDirPath.LastIndexOf("\\"));
+                                logDirPath = System.IO.Path.GetDirectoryName(logDirPath);
                                 LogUtility oLU = new LogUtility(logDirPath, "CHashCode.log", false, 14);
                                 oLU.PostMessage("After sync from server: HashCode for Configurator Global Changes is " + oNVPItem.GlobalChanges.GetHashCode() + ", HashCode for Configurator Preferences is " + oNVPItem.Preferences.GetHashCode());
                             }

@@ -131,12 +131,11 @@ namespace ZALDETIA.ApplicationObject
 			//initialize the SettingsFile
 			this.oAC = parameters.AppConfig ?? new clsApplicationConfiguration(parameters.AppPath);
 			m_sAppPath = parameters.AppPath;
-			// With no path given, the folder of this assembly is used, by cutting at the last
-			// backslash.
+			// With no path given, the folder of this assembly is used.
 			if(string.IsNullOrEmpty(m_sAppPath))
 			{
 				m_sAppPath = typeof(clsApplicationObject).Assembly.Location;
-				m_sAppPath = m_sAppPath.Substring(0, m_sAppPath.LastIndexOf(@"\")); //strip off the file name
+				m_sAppPath = System.IO.Path.GetDirectoryName(m_sAppPath); //strip off the file name
 			}
             m_bRootPKPathSet = false;
             m_sRootPKPath = string.Empty;

@@ -16,7 +16,7 @@ namespace WeltaRia.SplashScreen
 			try
 			{
 				string currentExecutingAssemblyPath = System.Reflection.Assembly.GetCallingAssembly().Location;
-				string assemblyBasePath = currentExecutingAssemblyPath.Substring(0, currentExecutingAssemblyPath.LastIndexOf("\\"));
+				string assemblyBasePath = System.IO.Path.GetDirectoryName(currentExecutingAssemblyPath);
 				string assemblyLocation = assemblyBasePath + "\\FENMEROConnectivityTests.dll";
 				Assembly connectivityTestsAssembly = Assembly.LoadFile(assemblyLocation);
 				Type connectivityTestsType = connectivityTestsAssembly.GetType("ZALDETIA.FENMEROConnectivityTests.FENMEROConnectivityTests");

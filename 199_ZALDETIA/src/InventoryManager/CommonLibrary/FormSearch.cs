@@ -1885,7 +1885,7 @@ namespace ZALDETIA.InventoryManager.CommonLibrary
                     sb.Append("</ItemMasters>");
 
                     string appPath = Assembly.GetExecutingAssembly().Location;
-                    appPath = appPath.Substring(0, appPath.LastIndexOf("\\"));
+                    appPath = System.IO.Path.GetDirectoryName(appPath);
 
                     fileName = System.IO.Path.Combine(appPath, Guid.NewGuid().ToString() + ".xml");
 
