@@ -5,7 +5,8 @@
 // element, one child a client: clientid, clientname, billname, ..., clientaddresses); sync/Groups.xml: the security groups
 // (Group elements: GroupID, Name, Description, SecurityLevel, SecurityXML), a user is given its own group;
 // sync/ClientsToReports.xml, sync/ReportAssociations.xml: the reports' clients and client associations;
-// sync/DeferredConversionDataList.xml, sync/SalesTerritoryList.xml: those lists in their serialized form;
+// sync/DeferredConversionDataList.xml, sync/SalesTerritoryList.xml, sync/Localizations.xml (the languages offered, a
+// FENMEROCultureList of FENMEROCulture elements: LCID, IsParent, ParentId): those lists in their serialized form;
 // sync/BrandsData.xml, sync/EnvironmentInfoData.xml, sync/MarginSettingsData.xml: the brands (CPBrands), the environment's
 // ParadigmID and the system margins (MinPct, MaxPct, MinAmt, MaxAmt), a section element each; sync/AttributeSignOffDisclaimer.txt:
 // the attribute sign-off disclaimer; sync/QuotePrintHeaders.xml, sync/MessageOfTheDay.xml: their file times are when
@@ -66,6 +67,8 @@ namespace AutoloaderServices
             Handlers.Add("GetPreferencesGlobalChanges2", a => new object[] { "Success", "Configurators", new string[0], "PreferencesXML", new string[0],
                 "GlobalChangesXML", new string[0], "GlobalSeriesChangesXML", new string[0], "PreferencesLastUpdated", new string[0],
                 "GlobalChangesLastUpdated", new string[0], "GlobalSeriesChangesLastUpdated", new string[0] });
+            // The languages the server offers (Tools > Options, compressed): none without the file.
+            Handlers.Add("GetAllLocalizations", a => new object[] { "Success", "serializedData", Compressed(ServerData("sync/Localizations.xml", "<FENMEROCultureList />")) });
             // Which reports each client may print, and which reports have client associations (compressed).
             Handlers.Add("GetClientsToReports", a => new object[] { "Success", "ReportXML", Compressed(ServerData("sync/ClientsToReports.xml", "<ClientsToReports />")) });
             Handlers.Add("GetClientsToReportsAssociationSetting", a => new object[] { "Success", "sXML", Compressed(ServerData("sync/ReportAssociations.xml", "")) });

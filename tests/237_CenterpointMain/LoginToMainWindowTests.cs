@@ -138,6 +138,28 @@ namespace Suite.Tests
             }
         }
 
+        // The language the user picked in Tools > Options, stored with the preferences beside the program, is the client's
+        // culture at its next start whatever the machine's locale (none or C here, whose invariant culture shows prices as
+        // ¤): the login's synchronisation log stamps its times as English (United States) does.
+        [Fact]
+        public void TheLanguageTheUserPickedIsTheClientsCultureAtStart()
+        {
+            string folder = MakeInstallation(out Process server);
+            try
+            {
+                var preferences = new ZALDETIA.ApplicationPrefs.ApplicationPrefs(ZALDETIA.CommonLibrary.QuoteTabs.LineItems, false,
+                    ZALDETIA.CommonLibrary.LineItemControlViews.Full, true, 200) { InterfaceCulture = new System.Globalization.CultureInfo(1033) };
+                File.WriteAllText(Path.Combine(folder, "ApplicationPreferences.xml"), preferences.GetSerialization());
+                Assert.True(StartAndWaitForWindow(folder, "dealer s3cret runcenterpoint", WeltaRia.CenterpointResources.Strings.StartPageTabName));
+                Assert.Matches(@"\[\d+/\d+/\d{4} \d+:\d\d:\d\d [AP]M\]", File.ReadAllText(Path.Combine(folder, "UserSync.log")));
+            }
+            finally
+            {
+                server.Kill();
+                Directory.Delete(folder, true);
+            }
+        }
+
         /// <summary>The installation's application object, for the dealer.</summary>
         private static ZALDETIA.ApplicationObject.clsApplicationObject Application(string folder)
         {

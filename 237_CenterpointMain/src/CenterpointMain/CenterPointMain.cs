@@ -277,6 +277,7 @@ namespace CenterpointMain
                 AppObject.User.ApplicationPreferences.InterfaceCulture.LCID != System.Windows.Forms.Application.CurrentCulture.LCID)
             {
                System.Windows.Forms.Application.CurrentCulture = AppObject.User.ApplicationPreferences.InterfaceCulture;
+               System.Threading.Thread.CurrentThread.CurrentCulture = System.Windows.Forms.Application.CurrentCulture;    // under Mono the setter above leaves the thread's culture as it was
                System.Threading.Thread.CurrentThread.CurrentUICulture = System.Windows.Forms.Application.CurrentCulture;
                     //changing the Current culture does not change the UI culture as well
             }
