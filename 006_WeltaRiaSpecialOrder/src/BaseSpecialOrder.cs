@@ -1472,7 +1472,7 @@ namespace WeltaRia.SpecialOrder
                     if (m_oCurrentStep == null && m_oLI.ConfiguratorType == ConfiguratorTypes.Inventory) // Only Inventory Manager uses this route.
                     {
                         m_oCurrentStep = new CustomProcessStep();
-                        m_oCurrentStep.TargetStatus = SpecialOrderStatus.Complete;
+                        m_oCurrentStep.TargetStatus = SpecialOrderStatus.Finished;
                     }
                     //set the date
                     if (m_oLI.specialOrderStatus != m_oCurrentStep.TargetStatus)
@@ -1484,7 +1484,7 @@ namespace WeltaRia.SpecialOrder
 
                 if (!m_bEnableCustomProcessWF && (comboApproval.SelectedIndex == 1))
                 {
-                    m_oLI.specialOrderStatus = SpecialOrderStatus.Complete;
+                    m_oLI.specialOrderStatus = SpecialOrderStatus.Finished;
                 }
 
                 m_oLI.SpecialOrderCanCopy = true;

@@ -387,7 +387,7 @@ namespace WeltaRia.SpecialOrder
 						m_oLineItem.SpecialOrderProcessComplete = false;
 
 						m_oLineItem.SpecialOrderApproval = false;
-						m_oLineItem.specialOrderStatus = SpecialOrderStatus.NotSet;
+						m_oLineItem.specialOrderStatus = SpecialOrderStatus.None;
 						m_oLineItem.SpecialOrderStatusID = 0;
 						m_oLineItem.SpecialOrderOpened = false;
 						m_oLineItem.SpecialOrderEmailSent = DateTime.MinValue;

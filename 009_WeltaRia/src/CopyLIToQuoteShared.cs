@@ -425,7 +425,7 @@ namespace WeltaRia
 
                 // Markups are only rebuilt when the source markup type is known (not None) and
                 // differs from the target quote's type.
-                if (addParams.OriginalMarkupType != MarkupTypes.None && targetQuote.MarkupType != addParams.OriginalMarkupType)
+                if (addParams.OriginalMarkupType != MarkupTypes.Neither && targetQuote.MarkupType != addParams.OriginalMarkupType)
                 {
                     UpdateLIOnMarkupTypeDifference(oLI, addParams.SourceQuote, AppObject, copiedLIM, ProgrammingPoints);
                 }

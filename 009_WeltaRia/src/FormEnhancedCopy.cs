@@ -106,14 +106,14 @@ namespace WeltaRia
 				(m_oTargetQuote.QuoteType == QuoteTypes.TwoStep ||
 				m_oAppObject.User.ValidateSecurity("TwoStepUser", sampleLine.DealerVendor.VendorID) ||
 				m_oAppObject.User.ValidateSecurity("TwoStep", sampleLine.DealerVendor.VendorID)) &&
-				(m_oTargetQuote.MarkupType != MarkupTypes.DiscountType ||
+				(m_oTargetQuote.MarkupType != MarkupTypes.Discount ||
 				!ZALDETIA.CommonLibrary.Pricing.AllowDiscountTypeForTwoStepQuotes);
 
 			bool bSourceQuoteDiscountTypeAllowed = m_oSourceQuote.MarkupType == MarkupTypes.TotalMarkup ||
 				(m_oSourceQuote.QuoteType == QuoteTypes.TwoStep ||
 				m_oAppObject.User.ValidateSecurity("TwoStepUser", sampleLine.DealerVendor.VendorID) ||
 				m_oAppObject.User.ValidateSecurity("TwoStep", sampleLine.DealerVendor.VendorID)) &&
-				(m_oSourceQuote.MarkupType != MarkupTypes.DiscountType ||
+				(m_oSourceQuote.MarkupType != MarkupTypes.Discount ||
 				!ZALDETIA.CommonLibrary.Pricing.AllowDiscountTypeForTwoStepQuotes);
 
 			if(bTargetQuoteDiscountTypeAllowed)

@@ -989,7 +989,7 @@ namespace WeltaRia
                         case CenterpointProjectGridFields.ContactName:
                             col.Text = m_oAppObject.AppConfig.SystemNameContactSingular + " " + Strings.Name;
                             break;
-                        case CenterpointProjectGridFields.Status:
+                        case CenterpointProjectGridFields.QuoteStatus:
                             col.Text = Strings.Status;
                             break;
                         default:
@@ -1009,7 +1009,7 @@ namespace WeltaRia
                     col.Width = col.MinWidth;
                     switch (field.FieldType)
                     {
-                        case CenterpointProjectGridFields.LastUpdatedOn:
+                        case CenterpointProjectGridFields.LastModified:
                         case CenterpointProjectGridFields.BookDate:
                             if (field.IsGroup)
                             {
@@ -1025,7 +1025,7 @@ namespace WeltaRia
                         case CenterpointProjectGridFields.QuoteNumber:
                             col.SortType = iGSortType.ByAuxValue;
                             break;
-                        case CenterpointProjectGridFields.Status:
+                        case CenterpointProjectGridFields.QuoteStatus:
                             if (field.IsGroup)
                             {
                                 // A grouped status groups by the text and icon written in
@@ -1046,7 +1046,7 @@ namespace WeltaRia
                         iGridProjects.GroupObject.Add(col.Key, col.SortOrder);
                         switch (field.FieldType)
                         {
-                            case CenterpointProjectGridFields.LastUpdatedOn:
+                            case CenterpointProjectGridFields.LastModified:
                             case CenterpointProjectGridFields.BookDate:
                                 // Date groups use the CustomGroupValue bucketing and keep the
                                 // column visible while grouped.
@@ -1280,7 +1280,7 @@ namespace WeltaRia
                             row.Cells[col.Key].Value = displayValue.FieldData;
                         }
                         break;
-                    case CenterpointProjectGridFields.LastUpdatedOn:
+                    case CenterpointProjectGridFields.LastModified:
                         displayValue = quote.OtherDisplayValues.GetField(ProjectTreeFieldType.LastUpdatedOn);
                         if (displayValue != null)
                         {
@@ -1299,7 +1299,7 @@ namespace WeltaRia
                             row.Cells[col.Key].AuxValue = ((DateTime)displayValue.FieldData).Ticks;
                         }
                         break;
-                    case CenterpointProjectGridFields.CustomerPO:
+                    case CenterpointProjectGridFields.PONumber:
                         displayValue = quote.OtherDisplayValues.GetField(ProjectTreeFieldType.CustomerPO);
                         if (displayValue != null)
                         {
@@ -1335,7 +1335,7 @@ namespace WeltaRia
                         // after 9 rather than after 1.
                         row.Cells[col.Key].AuxValue = quote.QuoteNumberInt;
                         break;
-                    case CenterpointProjectGridFields.Status:
+                    case CenterpointProjectGridFields.QuoteStatus:
                         // The manufacturing status feeds the sort index and the group text only
                         // when aggregate statuses are shown. The icon always receives
                         // quote.ManufacturingStatus.
@@ -1862,17 +1862,17 @@ namespace WeltaRia
                                     {
                                         menuItemRemoveCertify.Visible = true;
                                     }
-                                    if (quote.QuoteFlag == QuoteFlags.NoFlag && (quote.QuoteStatus != QuoteStatus.PendingOrderUploadError && quote.QuoteStatus != QuoteStatus.QuoteOrdered))
+                                    if (quote.QuoteFlag == QuoteFlags.None && (quote.QuoteStatus != QuoteStatus.PendingOrderUploadError && quote.QuoteStatus != QuoteStatus.QuoteOrdered))
                                     {
                                         FollowUpMenuItem.Visible = !m_oAppObject.User.ValidateSecurity("CannotFollowUp");
                                         ClearFlagMenuItem.Visible = false;
                                     }
-                                    else if (quote.QuoteFlag == QuoteFlags.NoFlag && quote.QuoteStatus == QuoteStatus.PendingOrderUploadError && quote.QuoteStatus == QuoteStatus.QuoteOrdered)
+                                    else if (quote.QuoteFlag == QuoteFlags.None && quote.QuoteStatus == QuoteStatus.PendingOrderUploadError && quote.QuoteStatus == QuoteStatus.QuoteOrdered)
                                     {
                                         FollowUpMenuItem.Visible = false;
                                         ClearFlagMenuItem.Visible = false;
                                     }
-                                    else if (quote.QuoteFlag != QuoteFlags.NoFlag && (quote.QuoteStatus != QuoteStatus.PendingOrderUploadError && quote.QuoteStatus != QuoteStatus.QuoteOrdered))
+                                    else if (quote.QuoteFlag != QuoteFlags.None && (quote.QuoteStatus != QuoteStatus.PendingOrderUploadError && quote.QuoteStatus != QuoteStatus.QuoteOrdered))
                                     {
                                         FollowUpMenuItem.Visible = !m_oAppObject.User.ValidateSecurity("CannotFollowUp");
                                         ClearFlagMenuItem.Visible = true;
@@ -2152,11 +2152,11 @@ namespace WeltaRia
                                 {
                                     ClearErrorMenuItem.Visible = true;
                                 }
-                                if (quote.QuoteFlag == QuoteFlags.NoFlag && (quote.QuoteStatus != QuoteStatus.PendingOrderUploadError && quote.QuoteStatus != QuoteStatus.QuoteOrdered))
+                                if (quote.QuoteFlag == QuoteFlags.None && (quote.QuoteStatus != QuoteStatus.PendingOrderUploadError && quote.QuoteStatus != QuoteStatus.QuoteOrdered))
                                 {
                                     FollowUpMenuItem.Visible = !m_oAppObject.User.ValidateSecurity("CannotFollowUp");
                                 }
-                                else if (quote.QuoteFlag != QuoteFlags.NoFlag && (quote.QuoteStatus != QuoteStatus.PendingOrderUploadError && quote.QuoteStatus != QuoteStatus.QuoteOrdered))
+                                else if (quote.QuoteFlag != QuoteFlags.None && (quote.QuoteStatus != QuoteStatus.PendingOrderUploadError && quote.QuoteStatus != QuoteStatus.QuoteOrdered))
                                 {
                                     FollowUpMenuItem.Visible = !m_oAppObject.User.ValidateSecurity("CannotFollowUp");
                                     ClearFlagMenuItem.Visible = true;
@@ -2232,7 +2232,7 @@ namespace WeltaRia
             // The row is assumed to be a quote row with a Tag, because iGrid raises this only for
             // data rows.
             ProjectGridDisplayQuoteInfo quote = (ProjectGridDisplayQuoteInfo)iGridProjects.Rows[e.RowIndex].Tag;
-            if (gridCell.ColKey == Convert.ToInt32(CenterpointProjectGridFields.LastUpdatedOn).ToString())
+            if (gridCell.ColKey == Convert.ToInt32(CenterpointProjectGridFields.LastModified).ToString())
             {
                 DisplayValue displayValue = quote.OtherDisplayValues.GetField(ProjectTreeFieldType.LastUpdatedOn);
                 if(displayValue != null)
@@ -2267,12 +2267,12 @@ namespace WeltaRia
             groupRowTextCell = iGridProjects.RowTextCol.Cells[e.AutoGroupRowIndex];
             switch (fieldType)
             {
-                case CenterpointProjectGridFields.Status:
+                case CenterpointProjectGridFields.QuoteStatus:
                     // Status group rows display text derived from the group row's icon index, not
                     // from the cell value.
                     groupRowTextCell.Value = ProjectControlGridHelpers.ConvertImageIndexToQuoteStatus(groupRowTextCell.ImageIndex, m_oProgrammingPoints);
                     break;
-                case CenterpointProjectGridFields.LastUpdatedOn:
+                case CenterpointProjectGridFields.LastModified:
                 case CenterpointProjectGridFields.BookDate:
                     object cellValue = iGridProjects.Cells[e.GroupedRowIndex, e.GroupedColIndex].Value;
                     if (cellValue != null)

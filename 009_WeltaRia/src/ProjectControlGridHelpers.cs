@@ -498,9 +498,9 @@ namespace WeltaRia
         public static System.Collections.Generic.List<ZALDETIA.CommonLibrary.CenterpointProjectGridFields> CreateFieldListForToolTips(ZALDETIA.CommonLibrary.CenterpointView view)
         {
             System.Collections.Generic.List<ZALDETIA.CommonLibrary.CenterpointProjectGridFields> fieldList = new System.Collections.Generic.List<ZALDETIA.CommonLibrary.CenterpointProjectGridFields>();
-            if (ZALDETIA.CommonLibrary.CenterPointViewFieldProjectGrid.GetField(view.Fields, CenterpointProjectGridFields.QUOTE_QuoteStatus) != null)
+            if (ZALDETIA.CommonLibrary.CenterPointViewFieldProjectGrid.GetField(view.Fields, CenterpointProjectGridFields.QuoteStatus) != null)
             {
-                fieldList.Add(ZALDETIA.CommonLibrary.CenterpointProjectGridFields.QUOTE_QuoteStatus);
+                fieldList.Add(ZALDETIA.CommonLibrary.CenterpointProjectGridFields.QuoteStatus);
             }
             return fieldList;
         }

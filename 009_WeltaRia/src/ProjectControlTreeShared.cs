@@ -144,7 +144,7 @@ namespace WeltaRia
 			int retVal = -1;
 
 			bool isError = !(QuoteErrors == QuoteErrors.NoError);
-			bool isFlagged = !(QuoteFlags == QuoteFlags.NoFlag);
+			bool isFlagged = !(QuoteFlags == QuoteFlags.None);
 
 			#region Child Types
 			bool childImageSelected = true;
@@ -676,7 +676,7 @@ namespace WeltaRia
 						// Message to display - we always want to show part of the message, though. formatted by column:
 						//  Status column: status description of quote/project, image contains additional descriptors, too
 						string text = null;
-						if ((CenterpointProjectGridFields)Convert.ToInt32(cell.Col.Key) == CenterpointProjectGridFields.Status)
+						if ((CenterpointProjectGridFields)Convert.ToInt32(cell.Col.Key) == CenterpointProjectGridFields.QuoteStatus)
 							text = ProjectControlGridHelpers.ConvertImageIndexToQuoteStatus(cell.ImageIndex, iGDragDropManager.ProgrammingPoints);
 						if (text != null)
 						{

@@ -1257,7 +1257,7 @@ namespace WeltaRia.BusinessLogic
             // global changes.
             if (!inSubConfigurator && !selectedQuestionInformation.IsDiffersBreakoutQuestion && !isProductSelectionChange)
             {
-                workflows |= UserConfigurationChangeWorkflows.ApplyToFuture;
+                workflows |= UserConfigurationChangeWorkflows.LineDefaults;
             }
             // This first check skips the questionName lookup and the library call when neither
             // workflow is being tracked.
@@ -1298,7 +1298,7 @@ namespace WeltaRia.BusinessLogic
             }
             if (allowEditToChangeParam.DisallowApplyingAsDefault)
             {
-                workflows &= ~(UserConfigurationChangeWorkflows.ApplyToFuture);
+                workflows &= ~(UserConfigurationChangeWorkflows.LineDefaults);
             }
             if (!userConfigurationChanges.TrackingIsActive(workflows))
             {

@@ -111,7 +111,7 @@ namespace WeltaRia
             // Flipping happens only in vendor mode, when the quote has a dealer-point markup type
             // that differs from its own type. When it is set, every markup value the user sees is
             // in m_eDisplayedMarkupType.
-            m_bFlipMarkupType = (m_oAppObject.VendorMode) && m_oQuote.MarkupTypeFromDealerPoint != MarkupTypes.None && m_oQuote.MarkupType != m_oQuote.MarkupTypeFromDealerPoint;
+            m_bFlipMarkupType = (m_oAppObject.VendorMode) && m_oQuote.MarkupTypeFromDealerPoint != MarkupTypes.Neither && m_oQuote.MarkupType != m_oQuote.MarkupTypeFromDealerPoint;
             m_eDisplayedMarkupType = (m_bFlipMarkupType) ? m_oQuote.MarkupTypeFromDealerPoint : m_oQuote.MarkupType;
 
             // If three step is active, lock two step markup fields

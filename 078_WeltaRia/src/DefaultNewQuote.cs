@@ -932,7 +932,7 @@ namespace WeltaRia
 					{
 						foreach(object item in comboFilter.Items)
 						{
-							if((ClientFilter)(EnumUIWrapper<ClientFilter>)item == ClientFilter.ActiveClients)
+							if((ClientFilter)(EnumUIWrapper<ClientFilter>)item == ClientFilter.ShowActive)
 							{
 								comboFilter.SelectedItem = item;
 								break;

@@ -52,7 +52,7 @@ namespace WeltaRia
 
         private float                   m_fDiscountAmt;
         private float                   m_fDiscountPct;
-        private MarkupTypes             m_iMarkupType = MarkupTypes.DML_MARKUP_DEALER;
+        private MarkupTypes             m_iMarkupType = MarkupTypes.Markup;
 
         public  bool                    DiscountEntered;
         private bool                    m_bApplyDiscountEvenThoughOverriddenDealerPrice;
@@ -278,7 +278,7 @@ namespace WeltaRia
             }
 
 
-            if (m_iMarkupType == MarkupTypes.DML_MARKUP_DEALER)
+            if (m_iMarkupType == MarkupTypes.Markup)
             {
                 lblDealerDiscountDollar.Text = string.Format(Strings.DealerDiscountDollarLabel, m_sDealer);
                 lblDiscountPercentage.Text = string.Format(Strings.DealerDiscountPercentLabel, m_sDealer);
@@ -638,7 +638,7 @@ namespace WeltaRia
                     , this.m_fDiscountPct / 100
                     , this.m_fDiscountAmt
                     , out sErrorMessage
-                    , markupTypeFromDealerPoint: MarkupTypes.DML_MARKUP_DISCOUNT
+                    , markupTypeFromDealerPoint: MarkupTypes.Discount
                 ))
                 {
                     MessageBox.Show(sErrorMessage, CenterpointQuoteControlsResources.Strings.Invalid + this.m_oQuote.MarkupType.ToString(), MessageBoxButtons.OK, MessageBoxIcon.Error); ;

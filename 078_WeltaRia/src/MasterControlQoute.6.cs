@@ -72,7 +72,7 @@ namespace WeltaRia
                                     // Unlocking a locked line whose configurator type needs
                                     // pricing updates means the master has to be priced again
                                     // after this call.
-                                    if (li.ManufacturerPricingLocked && priceChanges.LockPrices == LockPricesTypes.UnlockPrices && LockPricingHelpers.UpdatePricingFor(li.ConfiguratorType))
+                                    if (li.ManufacturerPricingLocked && priceChanges.LockPrices == LockPricesTypes.No && LockPricingHelpers.UpdatePricingFor(li.ConfiguratorType))
                                     {
                                         // The same master is listed only once, even when several
                                         // of its lines are unlocked.
@@ -84,7 +84,7 @@ namespace WeltaRia
                                     // This runs for both lock and unlock requests, so the first
                                     // argument is true only for LockPrices and false for
                                     // UnlockPrices.
-                                    li.SetManufacturingPriceLocked(priceChanges.LockPrices == LockPricesTypes.LockPrices, AppConfig.PriceLockingLocksAllPrices);
+                                    li.SetManufacturingPriceLocked(priceChanges.LockPrices == LockPricesTypes.Yes, AppConfig.PriceLockingLocksAllPrices);
                                 }
 
                                 // Handle the case where the Line is not MarkupAllFromList (Detail) but a Markup has been changed - in this case, update the Manufacturer Price so that it 

@@ -696,7 +696,7 @@ namespace WeltaRia
                         // For UpdateBothPricesToList the customer list price is copied from the
                         // dealer or list price according to the quote's markup type. Under any
                         // other markup type the price is locked but left at its current value.
-                        if (m_oQuote.MarkupType == MarkupTypes.Dealer)
+                        if (m_oQuote.MarkupType == MarkupTypes.Markup)
                         {
                             li.CustomerListPrice = li.DealerPrice;
                         }

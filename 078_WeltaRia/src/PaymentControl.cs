@@ -134,7 +134,7 @@ namespace WeltaRia
             // The casts of SelectedItem assume the method combo has a selection, which holds only
             // after Initialize has filled it. Calling this earlier, e.g. through the PaymentType
             // setter, throws on a null item.
-            if ((PaymentMethodEnum)cboPaymentMethod.SelectedItem == PaymentMethodEnum.Not_Entered)
+            if ((PaymentMethodEnum)cboPaymentMethod.SelectedItem == PaymentMethodEnum.None)
             {                
                 txtAmount.ForeColor = SystemColors.GrayText;
                 lblPaymentAmount.Enabled = false;
@@ -178,12 +178,12 @@ namespace WeltaRia
                 
                 pnlNotes.Enabled = true;
             }
-            pnlCreditCardInfo.Visible = (PaymentMethodEnum)cboPaymentMethod.SelectedItem == PaymentMethodEnum.Credit_Card;
-            if ((PaymentMethodEnum)cboPaymentMethod.SelectedItem == PaymentMethodEnum.Credit_Card)
+            pnlCreditCardInfo.Visible = (PaymentMethodEnum)cboPaymentMethod.SelectedItem == PaymentMethodEnum.CreditCard;
+            if ((PaymentMethodEnum)cboPaymentMethod.SelectedItem == PaymentMethodEnum.CreditCard)
             {
                 maskEditControlCreditCard.BackColorNumber = SystemColors.Control;
                 txtExpirationDisplay.BackColor = SystemColors.Control;                
-                if (cboCreditCardType.SelectedItem == null || (CreditCardTypes)cboCreditCardType.SelectedItem == CreditCardTypes.Unknown)
+                if (cboCreditCardType.SelectedItem == null || (CreditCardTypes)cboCreditCardType.SelectedItem == CreditCardTypes.None)
                 {                    
                     maskEditControlCreditCard.EditButtonEnabled = false;
                     maskEditControlCreditCard.ShowButtonEnabled = false;
@@ -303,7 +303,7 @@ namespace WeltaRia
             entry.ExpirationDate = m_oPaymentInformation.ExpirationDate;
             // The dialog always starts with an Unknown card type. The type chosen in it is not
             // copied back; the type comes only from cboCreditCardType.
-            entry.CreditCardType = CreditCardTypes.Unknown;
+            entry.CreditCardType = CreditCardTypes.None;
 
             entry.ShowDialog();
             
@@ -399,20 +399,20 @@ namespace WeltaRia
             {
                 // Not_Entered is always inserted at index 0, whatever the mask, so that
                 // SelectedIndex = 0 elsewhere always means "not entered".
-                if (method == PaymentMethodEnum.Not_Entered)
+                if (method == PaymentMethodEnum.None)
                     cboPaymentMethod.Items.Insert(0, method);
                 else if (((int)method & m_oAppObject.AppConfig.AvailablePaymentTypes) == (int)method)
                 {
                     cboPaymentMethod.Items.Add(method);
                 }
             }
-            if (m_oPaymentInformation.PaymentMethod != PaymentMethodEnum.Not_Entered)
+            if (m_oPaymentInformation.PaymentMethod != PaymentMethodEnum.None)
                 cboPaymentMethod.SelectedItem = m_oPaymentInformation.PaymentMethod;
             else
                 cboPaymentMethod.SelectedIndex = 0;
             #endregion
             cboCreditCardType.DataSource = Enum.GetValues(typeof(CreditCardTypes));
-            if (m_oPaymentInformation.CreditCardType != CreditCardTypes.Unknown)
+            if (m_oPaymentInformation.CreditCardType != CreditCardTypes.None)
                 cboCreditCardType.SelectedItem = m_oPaymentInformation.CreditCardType;
             else
                 cboCreditCardType.SelectedIndex = 0;
@@ -456,7 +456,7 @@ namespace WeltaRia
             }            
             switch ((PaymentMethodEnum)cboPaymentMethod.SelectedItem)
             {
-                case PaymentMethodEnum.Credit_Card:
+                case PaymentMethodEnum.CreditCard:
                     // Both card fields are reset from a previous Yellow highlight before
                     // rechecking, so only the first empty field is marked.
                     maskEditControlCreditCard.BackColorNumber = SystemColors.Control;
@@ -513,7 +513,7 @@ namespace WeltaRia
                 m_oPaymentInformation.PaymentMethod = (PaymentMethodEnum)cboPaymentMethod.SelectedItem;
                 switch ((PaymentMethodEnum)cboPaymentMethod.SelectedItem)
                 {
-                    case PaymentMethodEnum.Not_Entered:
+                    case PaymentMethodEnum.None:
                         break;
                     case PaymentMethodEnum.Cash:
                         {
@@ -540,7 +540,7 @@ namespace WeltaRia
                             }                                                        
                         }
                         break;
-                    case PaymentMethodEnum.Credit_Card:
+                    case PaymentMethodEnum.CreditCard:
                         {
                             m_oPaymentInformation.PaymentDate = dtpPaymentDate.Value;
                             try
@@ -656,7 +656,7 @@ namespace WeltaRia
                 if (maskEditControlAuthNumber.Number.Length > 0 || maskEditControlAccountNumber.Number.Length > 0)
                     cboPaymentMethod.SelectedItem = PaymentMethodEnum.Finance;
                 else
-                    cboPaymentMethod.SelectedItem = PaymentMethodEnum.Not_Entered;
+                    cboPaymentMethod.SelectedItem = PaymentMethodEnum.None;
                 EnableDisableFields();
             }
         }
@@ -671,7 +671,7 @@ namespace WeltaRia
                 if (maskEditControlAuthNumber.Number.Length > 0 || maskEditControlAccountNumber.Number.Length > 0)
                     cboPaymentMethod.SelectedItem = PaymentMethodEnum.Finance;
                 else
-                    cboPaymentMethod.SelectedItem = PaymentMethodEnum.Not_Entered;
+                    cboPaymentMethod.SelectedItem = PaymentMethodEnum.None;
                 EnableDisableFields();
             }
         }
@@ -846,7 +846,7 @@ namespace WeltaRia
         {
             // The edit and show buttons stay disabled until a known card type is chosen. Show is
             // further limited by the ViewCreditCardNumbers permission.
-            if (cboCreditCardType.SelectedItem == null || (CreditCardTypes)cboCreditCardType.SelectedItem == CreditCardTypes.Unknown)
+            if (cboCreditCardType.SelectedItem == null || (CreditCardTypes)cboCreditCardType.SelectedItem == CreditCardTypes.None)
             {
                 maskEditControlCreditCard.EditButtonEnabled = false;
                 maskEditControlCreditCard.ShowButtonEnabled = false;

@@ -281,7 +281,7 @@ namespace WeltaRia
 
                         if (m_oAppObject.User.ValidateSecurity("EditSystemSetupCharges") &&
                         ((SetupCharge)lstvwSetupCharges.SelectedItems[0].Tag).CustomSetupChargeType !=
-                                        CustomSetupChargeType.ManualSetupCharge)
+                                        CustomSetupChargeType.Manual)
                         {
                             mnuSetupChargeEdit.Visible = true;
                         }
@@ -625,7 +625,7 @@ namespace WeltaRia
             // Only manual and local database charge types are offered when a charge is created
             // from scratch.
             List<CustomSetupChargeType> setupChargeTypes = new List<CustomSetupChargeType>();
-            setupChargeTypes.Add(CustomSetupChargeType.ManualSetupCharge);
+            setupChargeTypes.Add(CustomSetupChargeType.Manual);
             setupChargeTypes.Add(CustomSetupChargeType.LocalDBSetupCharge);
             m_listCustomManualSetupCharges = m_oAppObject.DataAccess.GetCustomSetupCharges(false, false, setupChargeTypes);
         }

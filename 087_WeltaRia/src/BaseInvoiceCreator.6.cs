@@ -1845,7 +1845,7 @@ namespace WeltaRia
                         myXmlTextWriter.WriteElementString("PaymentType", qp.PaymentType.ToString());
                         myXmlTextWriter.WriteElementString("Description", qp.Description);
 
-                        if (qp.PaymentType == PaymentTypes.CreditCard)
+                        if (qp.PaymentType == PaymentTypes.Credit)
                             {
                             string strCreditCardType = qp.CreditCardType.ToString();
                             // The enum name would read as a single joined word, so American

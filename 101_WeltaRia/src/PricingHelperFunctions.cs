@@ -167,11 +167,11 @@ namespace WeltaRia
                     {
                         if (oLI.CustomerIsTaxable || bMustTax)
                         {
-                            taxable += oQuote.QuoteType == QuoteTypes.ConfigQuote ? oLI.TwoStepExtendedPrice : oLI.CustomerExtendedPrice;
+                            taxable += oQuote.QuoteType == QuoteTypes.OneStep ? oLI.TwoStepExtendedPrice : oLI.CustomerExtendedPrice;
                         }
                         else
                         {
-                            nontaxable += oQuote.QuoteType == QuoteTypes.ConfigQuote ? oLI.TwoStepExtendedPrice : oLI.CustomerExtendedPrice;
+                            nontaxable += oQuote.QuoteType == QuoteTypes.OneStep ? oLI.TwoStepExtendedPrice : oLI.CustomerExtendedPrice;
                         }
                         //call optional item logic here
                         foreach (clsLineItem opItemLi in oLI.LineItems)
@@ -183,12 +183,12 @@ namespace WeltaRia
                                 if (opItemLi.CustomerIsTaxable || bMustTax)
                                 {
                                     //Optional Are are not included on the TwoStepExtendedPrice so we need to add item qty to it.
-                                    taxable += (oQuote.QuoteType == QuoteTypes.ConfigQuote ? opItemLi.TwoStepExtendedPrice : opItemLi.CustomerExtendedPrice) * oLI.Quantity;
+                                    taxable += (oQuote.QuoteType == QuoteTypes.OneStep ? opItemLi.TwoStepExtendedPrice : opItemLi.CustomerExtendedPrice) * oLI.Quantity;
                                 }
                                 else
                                 {
                                     //Optional Are are not included on the TwoStepExtendedPrice so we need to add item qty to it.
-                                    nontaxable += (oQuote.QuoteType == QuoteTypes.ConfigQuote ? opItemLi.TwoStepExtendedPrice : opItemLi.CustomerExtendedPrice) * oLI.Quantity;
+                                    nontaxable += (oQuote.QuoteType == QuoteTypes.OneStep ? opItemLi.TwoStepExtendedPrice : opItemLi.CustomerExtendedPrice) * oLI.Quantity;
                                 }
                             }
                         }

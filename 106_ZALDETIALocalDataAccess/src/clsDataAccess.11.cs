@@ -279,7 +279,7 @@ namespace ZALDETIA.LocalDataAccess
         /// <returns></returns>
         public NameGUIDList GetClientsForUser(Guid UserID, bool bManufacturer, bool DisplayIntegrationID )
         {
-            return this.GetClientsForUser(UserID, bManufacturer, DisplayIntegrationID, ClientFilter.AllClients);
+            return this.GetClientsForUser(UserID, bManufacturer, DisplayIntegrationID, ClientFilter.ShowAll);
         }
 
         /// <summary>
@@ -313,7 +313,7 @@ namespace ZALDETIA.LocalDataAccess
                 //build the string based on the specified client filter...
                 switch (filter)
                 {
-                    case ClientFilter.ActiveClients:
+                    case ClientFilter.ShowActive:
                         if (!bManufacturer)
                             strSQL.Append(" AND ");
                         else

@@ -326,12 +326,12 @@ public partial class clsDataAccess : IDataAccess.IDataAccess
         /// 2 for MarkupType.Margin</returns>
         public MarkupTypes GetClientMarkupType(System.Guid ClientID)
         {
-            MarkupTypes oResult = MarkupTypes.None;
+            MarkupTypes oResult = MarkupTypes.Neither;
             DbConnection oConn = this.GetDBConnection();
             DbCommand oCommand = DBFactory.GetCommand(this.m_eCenterpointDBType, "select markuptype from clients where clientid = '" + ClientID.ToString() + "'", oConn);
             DbDataReader oReader = oCommand.ExecuteReader();
 
-            // No client row and a null markup type both leave MarkupTypes.None.
+            // No client row and a null markup type both leave MarkupTypes.Neither.
             if (oReader.Read())
             {
                 if (oReader[0] != System.DBNull.Value)
@@ -342,7 +342,7 @@ public partial class clsDataAccess : IDataAccess.IDataAccess
                 }
                 else
                 {
-                    oResult = MarkupTypes.None;
+                    oResult = MarkupTypes.Neither;
                 }
             }
 

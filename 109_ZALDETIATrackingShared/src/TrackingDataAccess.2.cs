@@ -293,13 +293,13 @@ namespace ZALDETIA.TrackingShared
 
                     // Users are notified only when the procedure reports Unlocked in its output
                     // status. Any other reported status posts nothing.
-                    if (Convert.ToInt16(comm.Parameters["@ProductionStatus"].Value) == (short)ProductionStatus.Unlocked)
+                    if (Convert.ToInt16(comm.Parameters["@ProductionStatus"].Value) == (short)ProductionStatus.None)
                     {
                         // The database server's time is used to stamp the message, not the local
                         // clock.
                         DateTime time = this.GetServerTime();
 
-                        string szMessage = CreateUpdateLineItemProductionStatusMessage(QuoteID, lineitemmasterid, lineItemID, time, ProductionStatus.Locked);
+                        string szMessage = CreateUpdateLineItemProductionStatusMessage(QuoteID, lineitemmasterid, lineItemID, time, ProductionStatus.InProduction);
                         string szMessageName = "LineItem#: " + lineItemNumber + " has been locked for SalesOrder #: " + quoteNumber;
                         this.PostMessageForQuote(QuoteID, szMessage, szMessageName, true, true, conn, time);
                     }
@@ -442,7 +442,7 @@ namespace ZALDETIA.TrackingShared
         /// </summary>
         private ProductionStatus GetProductionStatus(Guid LineItemID)
         {
-            ProductionStatus ret = ProductionStatus.Unlocked;
+            ProductionStatus ret = ProductionStatus.None;
 
             SqlConnection conn = this.GetFENMEROConn();
             SqlCommand cmd = new SqlCommand("select productionstatus from lineitems where lineitemid = @LineItemID", conn);

@@ -56,7 +56,7 @@ namespace ZALDETIA.CommonLibrary
                         oNewLI.DealerMarkupAmt = oOldLI.DealerMarkupAmt;
                         oNewLI.DealerMarkupPct = oOldLI.DealerMarkupPct;
                         oNewLI.ApplyDiscToOverriddenDealerPrice = oOldLI.ApplyDiscToOverriddenDealerPrice;
-                        if (oQuote.MarkupType == MarkupTypes.NonCataloged)
+                        if (oQuote.MarkupType == MarkupTypes.Markup)
                         {
 
                             // Reverses the non-cataloged markup on the old line, whose price was
@@ -366,7 +366,7 @@ namespace ZALDETIA.CommonLibrary
                         oOldLI.DealerMarkupPct = oNewLI.DealerMarkupPct;
 
                         //Check direction of markup - price calculation differs accordingly
-                        if (oQuote.MarkupType == MarkupTypes.NonCataloged)
+                        if (oQuote.MarkupType == MarkupTypes.Markup)
                         {
                             oNewLI.DealerPrice = (oNewLI.DealerPrice * (1 + oNewLI.DealerMarkupPct) + oNewLI.DealerMarkupAmt);
                             oOldLI.DealerPrice = (oOldLI.DealerPrice * (1 + oOldLI.DealerMarkupPct) + oOldLI.DealerMarkupAmt);
@@ -866,7 +866,7 @@ namespace ZALDETIA.CommonLibrary
                     }
                 }
 
-                if (eMarkupType == MarkupTypes.NonCataloged)
+                if (eMarkupType == MarkupTypes.Markup)
                 {
 
                     if ((oLI.ConfiguratorType == ConfiguratorTypes.Blank) || (oLI.ConfiguratorType == ConfiguratorTypes.NCPCatalog))
@@ -962,7 +962,7 @@ namespace ZALDETIA.CommonLibrary
                     }
 
                     //And apply the markup
-                    if (eMarkupType == MarkupTypes.NonCataloged)
+                    if (eMarkupType == MarkupTypes.Markup)
                     {
                         if (twoStepQuote)
                         {

@@ -13,8 +13,7 @@ namespace ZALDETIA.CommonLibrary
         QuoteStatus,
         CreationDate,
         LastModified,
-        // Named by 009 (the project grid): the same fields under their names there, then new ones.
-        QUOTE_QuoteStatus = QuoteStatus, Status = QuoteStatus, CustomerPO = PONumber, LastUpdatedOn = LastModified,
+        // Named by 009 (the project grid).
         BookDate = 10, CustomField1, CustomField2
     }
 }

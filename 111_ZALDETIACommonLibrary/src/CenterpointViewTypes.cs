@@ -5,6 +5,5 @@ namespace ZALDETIA.CommonLibrary
     {
         ProjectGrid = 0,
         Estimate = 1,
-        Projects = ProjectGrid
     }
 }

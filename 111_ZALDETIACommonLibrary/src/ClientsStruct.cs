@@ -526,7 +526,7 @@ namespace ZALDETIA.CommonLibrary
 			m_oCustContact = null;
 
             // the markup is a percentage by default
-            m_iMarkupType = (int)MarkupTypes.MarkupTypePercentage;
+            m_iMarkupType = (int)MarkupTypes.Markup;
 
             // GP properties
             m_sGreatPlainsAccountNumber = "";
@@ -1335,7 +1335,7 @@ namespace ZALDETIA.CommonLibrary
                 // The markup type is written only when it is not a percentage. When the element is
                 // absent, the loader keeps the current type, which is percentage on a fresh
                 // instance.
-                if (m_iMarkupType != (int)MarkupTypes.MarkupTypePercentage)
+                if (m_iMarkupType != (int)MarkupTypes.Markup)
                 {
                     xmlWriter.WriteStartElement("markuptype");
                     xmlWriter.WriteString(m_iMarkupType.ToString());

@@ -6,7 +6,5 @@ namespace ZALDETIA.CommonLibrary
         None = 0,
         // Members the business logic names (appended).
         AmericanExpress = 1,
-        // Named by 078 (CenterpointQuoteControls).
-        Unknown = None
     }
 }

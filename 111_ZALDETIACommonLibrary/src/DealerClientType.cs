@@ -6,6 +6,5 @@ namespace ZALDETIA.CommonLibrary
         NotSpecified = 0,
         Builder = 1,
         PropertyOwner = 2,
-        None = NotSpecified
     }
 }

@@ -197,11 +197,9 @@ namespace ZALDETIA.CommonLibrary
         Deleted,
         Hold,
         Prospect,
-        InActive = Inactive,
         statusEnabled = 5,
         statusDisabled = 6,
         statusGray = 7,
-        Delete = Deleted,
         // Named by 078 (new quote: the clients the list leaves out).
         Temporary = 8
     }
@@ -487,15 +485,11 @@ namespace ZALDETIA.CommonLibrary
         None = 0,
         GlobalChange = 1,
         LineDefaults = 2,
-        DefaultsSuggested = LineDefaults,
-        ChangesForGlobalOffered = GlobalChange,
         // Members the business logic names (appended).
-        ApplyToFuture = LineDefaults,
         ApplyLineDefaults = 4,
         PrimarySession = 8,
         SecondarySession = 16,
         SubsessionMulling = 32,
-        GlobalChangesWorkflow = GlobalChange,
         ConfiguratorUIChangeWorkflow = 64,
         // Named by 009 (WeltaRia.ClientApplication).
         Assessments = 128, LineItem = 256,
@@ -517,14 +511,6 @@ namespace ZALDETIA.CommonLibrary
         ProductChanged = 4194304,
         ProductSelection = 8388608,
         SuggestedChanges = 16777216,
-        // Named by 132's steps configurator (appended).
-        ChangeOrder = ProductChanged,
-        DecChangeWorkflowProdSel = ProductSelection,
-        Editing = Configurator,
-        MonsterMull = ChangeMull,
-        ProdSelForNewSettingsWindow = ProductSelection,
-        ResetAnswers = ClearAnswers,
-        UnitMull = MullUnit
     }
 
     public enum WPFTextAlignment
@@ -643,11 +629,6 @@ namespace ZALDETIA.CommonLibrary
         Yes,
         Tax1Only,
         Tax2Only,
-        NoCharge = No,
-        TaxCharge = Yes,
-        NoCharge1TaxCharge = Tax1Only,
-        NoCharge2TaxCharge = Tax2Only,
-        Taxable = Yes,
         // Named by 078 (CenterpointQuoteControls).
         eTaxInTax1 = 4, eTaxInTax2, eTaxInTax3, Manual
     }
@@ -722,7 +703,6 @@ namespace ZALDETIA.CommonLibrary
         NotSpecified = 0,
         Builder,
         HomeOwner, 
-        NotApplicable = NotSpecified,
         Direct = HomeOwner + 1,
     }
 

@@ -8,7 +8,7 @@ namespace ZALDETIA.CommonLibrary
         QuotePrint = 2,
         Sketch = 3,
         // Named by 123 (BaseQuoteHeader).
-        NotSet = None, Ship = 4,
+        Ship = 4,
         // Named by 214 (formNewClient, with the resource schedule module).
         ShipDirectlyToEndUser = 5
     }

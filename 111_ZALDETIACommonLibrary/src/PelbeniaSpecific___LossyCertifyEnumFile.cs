@@ -237,7 +237,6 @@ namespace ZALDETIA.CommonLibrary
 		SpecialStock4 = 119,
 		SpecialStock5 = 120,
 		MirrorImage = 121,
-		undefined = None
 	}
 
 	public enum InsuranceChargeType
@@ -554,9 +553,6 @@ namespace ZALDETIA.CommonLibrary
 		NoChange,
 		Yes,
 		No,
-		// appended for 078 MasterControlQoute (h078b)
-		LockPrices = Yes,
-		UnlockPrices = No,
 	}
 
 	public enum Lockup
@@ -1541,8 +1537,6 @@ namespace ZALDETIA.CommonLibrary
 		CreditCard,
 		Check,
 		Finance = 4,
-		// Named by 078 (CenterpointQuoteControls).
-		Not_Entered = None, Credit_Card = CreditCard
 	}
 
 	public enum PaymentTypes
@@ -1556,7 +1550,6 @@ namespace ZALDETIA.CommonLibrary
 		RefundAsCheck,
 		RefundAsCreditCard,
 		RefundAsFullCreditOnAccount,
-		CreditCard = Credit
 	}
 
 	public enum PerformUpdatePKSkipReason

@@ -518,7 +518,7 @@ namespace ZALDETIA.CommonLibrary
                 // Get the dealer price before any existing markups - this will simply be
                 // the list price after we (re)apply existing markups, but it could be
                 // exactly the list price as well.
-                if (markupType == MarkupTypes.Dealer)
+                if (markupType == MarkupTypes.Markup)
                 {
                     newDealerPrice = (lineItem.DealerPrice - lineItem.DealerMarkupAmt) / (1.0 + lineItem.DealerMarkupPct);
                 }
@@ -547,7 +547,7 @@ namespace ZALDETIA.CommonLibrary
             if (markupPercentage.HasValue)
             {
                 double multiplier;
-                if (markupType == MarkupTypes.Dealer)
+                if (markupType == MarkupTypes.Markup)
                 {
                     multiplier = 1.0 + markupPercentage.Value;
                 }
@@ -566,7 +566,7 @@ namespace ZALDETIA.CommonLibrary
                     newMarkupAmount *= multiplier;
                 }
 
-                if (markupType == MarkupTypes.Dealer)
+                if (markupType == MarkupTypes.Markup)
                 {
                     // Percentages compound for dealer markups: 0.1 followed by 0.2 gives 0.1 + 0.2
                     // + 0.02 = 0.32.
@@ -581,7 +581,7 @@ namespace ZALDETIA.CommonLibrary
             // Apply a markup amount, if specified
             if (markupAmount.HasValue)
             {
-                if (markupType == MarkupTypes.Dealer)
+                if (markupType == MarkupTypes.Markup)
                 {
                     newDealerPrice += markupAmount.Value;
                 }

@@ -16,7 +16,6 @@ namespace ZALDETIA.CommonLibrary
         View = 8,
         ImportUnit = 9,
         Vendo = 10,       
-        Unknown = None,
         // Members the business logic names (appended).
         Configurator = 11,
         ConfiguratorCP = 12,
@@ -50,7 +49,5 @@ namespace ZALDETIA.CommonLibrary
         PrimusWindow = 105,
         Summary = 106,
         TOHB4B = 107,
-        // Named by 059's window and door configurator (appended).
-        WebCenterPointTablet = TabletCenterPoint
     }
 }

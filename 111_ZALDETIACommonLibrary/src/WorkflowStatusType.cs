@@ -15,7 +15,6 @@ namespace ZALDETIA.CommonLibrary
         Remove = 3, // These statuses were removed from the table 
         FirstStep = 4,
         InProgress = 5,
-        Start = FirstStep,
         // A status that follows a workflow group (the helper classes' verification check names it).
         Workflow = 6
     }

@@ -174,17 +174,17 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // the search and parent filters below can always start with AND.
                 switch (filter)
                 {
-                    case ClientFilter.ActiveOnly:
+                    case ClientFilter.ShowActive:
                         cmd.Parameters.AddWithValue("@Status", Convert.ToInt32(StatusTypes.IsActive));
                         // A NULL status counts as active here, but not in the ActiveInactive case,
                         // which matches only the two explicit values.
                         sSql += "WHERE (Clients.Status IS NULL OR Clients.Status = @Status) ";
                         break;
-                    case ClientFilter.InactiveOnly:
+                    case ClientFilter.ShowInactive:
                         cmd.Parameters.AddWithValue("@Status", Convert.ToInt32(StatusTypes.IsInactive));
                         sSql += "WHERE Clients.Status = @Status ";
                         break;
-                    case ClientFilter.ActiveInactive:
+                    case ClientFilter.ShowAll:
                         cmd.Parameters.AddWithValue("@StatusActive", Convert.ToInt32(StatusTypes.IsActive));
                         cmd.Parameters.AddWithValue("@StatusInactive", Convert.ToInt32(StatusTypes.IsInactive));
                         sSql += "WHERE Clients.Status = @StatusActive or Clients.Status = @StatusInactive ";
@@ -200,13 +200,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
             
                 switch (filter)
                 {
-                    case ClientFilter.ActiveOnly:
+                    case ClientFilter.ShowActive:
                         cmd.Parameters.AddWithValue("@Status", Convert.ToInt32(StatusTypes.IsActive));
                         // Non-manufacturers are always limited to clients mapped to the current
                         // user.
                         sSql += "WHERE UsersToClients.UserID = @UserID AND (Clients.Status IS NULL OR Clients.Status = @Status) ";
                         break;
-                    case ClientFilter.InactiveOnly:
+                    case ClientFilter.ShowInactive:
                         cmd.Parameters.AddWithValue("@Status", Convert.ToInt32(StatusTypes.IsInactive));
                         sSql += "WHERE UsersToClients.UserID = @UserID AND Clients.Status = @Status ";
                         break;

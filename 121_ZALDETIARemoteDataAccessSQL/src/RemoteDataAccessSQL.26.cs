@@ -220,7 +220,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         public override NameGUIDList GetClientsForUser(Guid UserID, bool bManufacturer, bool DisplayIntegrationID)
         {
-            return GetClientsForUser(UserID, bManufacturer, DisplayIntegrationID, ClientFilter.None);
+            return GetClientsForUser(UserID, bManufacturer, DisplayIntegrationID, ClientFilter.ShowAll);
         }
 
         public override NameGUIDList GetClientsForUser(Guid UserID, bool bManufacturer, bool DisplayIntegrationID, ClientFilter filter)
@@ -244,10 +244,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                 // The filter text is joined onto the base query. The user query already has a
                 // WHERE, so it is extended with AND. The all-clients query has none, so it starts
-                // one. ClientFilter.None adds nothing.
+                // one. ClientFilter.ShowAll adds nothing.
                 switch (filter)
                 {
-                    case ClientFilter.ActiveOnly:
+                    case ClientFilter.ShowActive:
                         if (!bManufacturer)
                         {
                             sb.Append(" AND ");
@@ -261,7 +261,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         sb.Append(" (Clients.Status IS NULL OR Clients.Status = " + Convert.ToInt32(StatusTypes.Active) + ") ");
                        
                         break;
-                    case ClientFilter.InactiveOnly:
+                    case ClientFilter.ShowInactive:
                         if (!bManufacturer)
                         {
                             sb.Append(" AND ");
@@ -270,9 +270,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         {
                             sb.Append(" WHERE ");
                         }
-                        sb.Append(" Clients.Status = " + Convert.ToInt32(StatusTypes.InActive) + " ");
+                        sb.Append(" Clients.Status = " + Convert.ToInt32(StatusTypes.Inactive) + " ");
                         break;
-                    case ClientFilter.AllActiveInactive:
+                    case ClientFilter.ShowAll:
                         if (!bManufacturer)
                         {
                             sb.Append(" AND ");
@@ -281,7 +281,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         {
                             sb.Append(" WHERE ");
                         }
-                        sb.Append(" (Clients.Status = " + Convert.ToInt32(StatusTypes.Active) + " or Clients.Status = " + Convert.ToInt32(StatusTypes.InActive) + ") ");
+                        sb.Append(" (Clients.Status = " + Convert.ToInt32(StatusTypes.Active) + " or Clients.Status = " + Convert.ToInt32(StatusTypes.Inactive) + ") ");
                         break;
                 }
                 // Appended after the filter so ORDER BY comes last in the statement.

@@ -65,7 +65,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 					{
 						selectstmt += " and (lineitems.SpecialOrderUnitTiny = 1) ";
 					}
-					selectstmt = selectstmt + " and SpecialOrderStatus <> " + Convert.ToInt32(Quotation.SpecialOrderStatus.Complete).ToString() + "";
+					selectstmt = selectstmt + " and SpecialOrderStatus <> " + Convert.ToInt32(Quotation.SpecialOrderStatus.Finished).ToString() + "";
 
 				}
 				else
@@ -80,7 +80,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 						selectstmt += " and (lineitems.SpecialOrderUnitTiny = 1) ";
 					}
 
-					selectstmt = selectstmt + " and SpecialOrderStatus = " + Convert.ToInt32(SpecialUnitStatus).ToString() + " and SpecialOrderStatus <> " + Convert.ToInt32(Quotation.SpecialOrderStatus.Complete).ToString() + "";
+					selectstmt = selectstmt + " and SpecialOrderStatus = " + Convert.ToInt32(SpecialUnitStatus).ToString() + " and SpecialOrderStatus <> " + Convert.ToInt32(Quotation.SpecialOrderStatus.Finished).ToString() + "";
 				}
 
 				selectstmt += SearchCriteria;

@@ -694,7 +694,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         oCommand.Parameters.AddWithValue("@GetBillingInfo", doBilling);
                         oCommand.Parameters.AddWithValue("@GetSubaccountInfo", checkForSubAccounts);
                         // Any filter other than ActiveClientsOnly includes inactive clients.
-                        oCommand.Parameters.AddWithValue("@GetInactiveClients", ClientFilter.ActiveClientsOnly != filter);
+                        oCommand.Parameters.AddWithValue("@GetInactiveClients", ClientFilter.ShowActive != filter);
                         oCommand.Parameters.AddWithValue("@GetSetShipAddressDefaults", searchShipAddresses);
 
                         // The parent parameters are sent only for a non-empty parent ID.

@@ -173,15 +173,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
 								{
 									PKTest.BaselineSessionID = dr.GetInt32(19);
 								}
-								// A NULL context reads as WebConfiguratorContext.Unknown rather
-								// than the enum's default value.
+								// A NULL context reads as WebConfiguratorContext.None.
 								if (dr["ConfiguratorContext"] != DBNull.Value)
 								{
 									PKTest.ConfiguratorContext = (WebConfiguratorContext)Convert.ToInt32(dr["ConfiguratorContext"]);
 								}
 								else
 								{
-									PKTest.ConfiguratorContext = WebConfiguratorContext.Unknown;
+									PKTest.ConfiguratorContext = WebConfiguratorContext.None;
 								}
 
 								if (!dr.IsDBNull(21))

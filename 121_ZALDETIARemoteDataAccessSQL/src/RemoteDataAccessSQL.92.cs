@@ -109,7 +109,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     // Optional values are only sent when set; an omitted parameter takes the
                     // procedure's own default, so zero, false and NotApplicable are never written
                     // explicitly.
-                    if (touch.RateType != TouchTimeRateType.NotApplicable)
+                    if (touch.RateType != TouchTimeRateType.NotSpecified)
                         cmdAddTouchTime.Parameters.AddWithValue("@Type", (int)touch.RateType);
                     // Zero or negative counts are not passed, so a CrewSize of 0 cannot be stored
                     // as 0; it comes back through the procedure's default.

@@ -86,7 +86,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 + " JOIN Quotes Q On Q2Q.ChildQuoteID = Q.QuoteID WHERE Q2Q.ParentQuoteID = '"
                 + gQuoteID.ToString() + "'" + " AND Q.Status = '"
                 + Convert.ToInt32(Quotation.QuoteStatus.TemplateOrOption).ToString() + "'" + " AND Q.ChildType = '"
-                + Convert.ToInt32(Quotation.ChildQuoteTypes.Option).ToString() + "'", conn)
+                + Convert.ToInt32(Quotation.ChildQuoteTypes.TemplateOption).ToString() + "'", conn)
             {
                 CommandType = CommandType.Text,
                 CommandTimeout = CommandTimeOut

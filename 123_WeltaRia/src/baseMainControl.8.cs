@@ -674,7 +674,7 @@ namespace WeltaRia
 						}
 						else
 						{
-							this.cmbHeldItemDeliveryMethod.SelectedItem = HeldItemDeliveryMethods.NotSet;
+							this.cmbHeldItemDeliveryMethod.SelectedItem = HeldItemDeliveryMethods.None;
 						}
 					}
 				}

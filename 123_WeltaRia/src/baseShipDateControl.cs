@@ -104,7 +104,7 @@ namespace WeltaRia
             {
                 LineItemTag oTag =(LineItemTag)oItem.Tag;
 
-                if (oTag.status == ZALDETIA.CommonLibrary.Quotation.ProductionStatus.Locked)
+                if (oTag.status == ZALDETIA.CommonLibrary.Quotation.ProductionStatus.InProduction)
                     continue;
                 // With a shipping calendar, only lines made at the given shipping branch take this
                 // date.
@@ -444,7 +444,7 @@ namespace WeltaRia
                     if (oItem.SubItems[4].Text == BaseQuoteHeaderResources.Strings.RunLeadTime)
                         continue;
 
-                    if (oTag.status != ZALDETIA.CommonLibrary.Quotation.ProductionStatus.Locked)
+                    if (oTag.status != ZALDETIA.CommonLibrary.Quotation.ProductionStatus.InProduction)
                     {
                         if (dtShipDatePicker.Value == DateTime.MinValue)
                             oItem.SubItems[1].Text = "None";
@@ -535,7 +535,7 @@ namespace WeltaRia
                     foreach (ListViewItem oItem in listLines.SelectedItems)
                     {
                         oTag = (LineItemTag)oItem.Tag;
-                        if (oTag.status != ZALDETIA.CommonLibrary.Quotation.ProductionStatus.Locked)
+                        if (oTag.status != ZALDETIA.CommonLibrary.Quotation.ProductionStatus.InProduction)
                         {
                             if (HelperClasses.LineItemHelper.SetLineItemShipDate(oQuote, AppObject, oTag.LineItemID, dtShipDatePicker.Value))
                             {

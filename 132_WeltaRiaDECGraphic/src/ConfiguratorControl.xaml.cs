@@ -93,7 +93,7 @@ namespace WeltaRia.DECGraphic {
                     convertor.ConvertWGToLIMForNewLine(
                         NextLIM,
                         WindowGroup,
-                        ZALDETIA.CommonLibrary.ConfigurationStatus.Completed,
+                        ZALDETIA.CommonLibrary.ConfigurationStatus.CompletedNormally,
                         Configuration.CenterpointAppConfig,
                         Configuration.IsDealerQuoteLine,
                         Configuration.KeepOverrideDealerPricing,
@@ -132,7 +132,7 @@ namespace WeltaRia.DECGraphic {
                     convertor.ConvertWGToLIMForEditLine(
                         NextLIM,
                         WindowGroup,
-                        ZALDETIA.CommonLibrary.ConfigurationStatus.Completed,
+                        ZALDETIA.CommonLibrary.ConfigurationStatus.CompletedNormally,
                         Configuration.CenterpointAppConfig,
                         Configuration.KeepOverrideDealerPricing,
                         Configuration.KeepOverrideCustomerPricing,

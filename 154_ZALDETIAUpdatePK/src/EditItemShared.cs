@@ -531,7 +531,7 @@ namespace ZALDETIA.UpdatePK
                                     m_oGCWorkFlow.Initialize(quote, this.m_oProgrammingPoints, m_oAppObject);
                                     if (m_oGCWorkFlow.HasCandidatesForGlobalChangeOnEdit(lim))
                                     {
-                                        userConfigurationChangeWorkflows |= UserConfigurationChangeWorkflows.GlobalChangesWorkflow;
+                                        userConfigurationChangeWorkflows |= UserConfigurationChangeWorkflows.GlobalChange;
                                     }
                                 }
                                 myCNP.UserConfigurationChanges = UserConfigurationChangesSessionData.InitializeUserConfigurationChanges(userConfigurationChangeWorkflows, m_oAppObject, quote, false);
@@ -662,7 +662,7 @@ namespace ZALDETIA.UpdatePK
                             UserConfigurationChangesSessionData.ProcessUserConfigurationChanges(myCNP.UserConfigurationChanges, m_oAppObject, quote);
                             if (m_oGCWorkFlow != null && myCNP.UserConfigurationChanges != null)
                             {
-                                if (myCNP.UserConfigurationChanges.HasSuggestedChanges(UserConfigurationChangeWorkflows.GlobalChangesWorkflow))
+                                if (myCNP.UserConfigurationChanges.HasSuggestedChanges(UserConfigurationChangeWorkflows.GlobalChange))
                                 {
                                     Form m_parentForm = null;
                                     if (this.m_oParentControl != null)
@@ -676,7 +676,7 @@ namespace ZALDETIA.UpdatePK
                                             m_parentForm = oControl.FindForm();
                                         }
                                     }
-                                    m_oGCWorkFlow.GlobalChangesAfterEditWorkflowForNonAssessment(lim, myCNP.UserConfigurationChanges.GetSuggestedChanges(UserConfigurationChangeWorkflows.GlobalChangesWorkflow), m_parentForm, out List<clsLineItemMaster> gcEditedLineItemMasters, customerDiscount, keepPrices, keepLineCustomerPrices);
+                                    m_oGCWorkFlow.GlobalChangesAfterEditWorkflowForNonAssessment(lim, myCNP.UserConfigurationChanges.GetSuggestedChanges(UserConfigurationChangeWorkflows.GlobalChange), m_parentForm, out List<clsLineItemMaster> gcEditedLineItemMasters, customerDiscount, keepPrices, keepLineCustomerPrices);
                                     if (gcEditedLineItemMasters != null && gcEditedLineItemMasters.Count > 0)
                                     {
                                         foreach (clsLineItemMaster editedLine in gcEditedLineItemMasters)

@@ -762,7 +762,7 @@ namespace ZALDETIA.CenterpointUI
                 oPayment.PaymentStatus = TransactionStatuses.Complete;
                 bSuccess = true;
             }
-            else if (oPayment.PaymentType == PaymentTypes.CreditCard && m_oAppObject.AppConfig.QuickBooksMerchantServicesIntegration)
+            else if (oPayment.PaymentType == PaymentTypes.Credit && m_oAppObject.AppConfig.QuickBooksMerchantServicesIntegration)
             {
                 // The merchant call uses the quote's client, so ClientID is set before each
                 // attempt, including retries.
@@ -795,7 +795,7 @@ namespace ZALDETIA.CenterpointUI
                     bSuccess = false;
                 }
             }
-            else if (oPayment.PaymentType == PaymentTypes.CreditCard)
+            else if (oPayment.PaymentType == PaymentTypes.Credit)
             {
                 if (ZALDETIABox.Show(CenterpointUIResources.Strings.CreditCardTransactionConfirm, this.Text, MessageBoxButtons.OKCancel) == DialogResult.OK)
                 {
@@ -833,7 +833,7 @@ namespace ZALDETIA.CenterpointUI
                 payment.RefundDate = payment.Date;
                 bSuccess = true;
             }
-            else if (payment.PaymentType == PaymentTypes.CreditCard)
+            else if (payment.PaymentType == PaymentTypes.Credit)
             {
                 if (m_oAppObject.AppConfig.QuickBooksMerchantServicesIntegration)
                 {
@@ -900,7 +900,7 @@ namespace ZALDETIA.CenterpointUI
                 CashDepositsHelper.UpdatesAfterProcessingVoid(oPayment);
                 bSuccess = true;
             }
-            else if (oPayment.PaymentType == PaymentTypes.CreditCard && m_oAppObject.AppConfig.QuickBooksMerchantServicesIntegration)
+            else if (oPayment.PaymentType == PaymentTypes.Credit && m_oAppObject.AppConfig.QuickBooksMerchantServicesIntegration)
             {
                 oPayment.ClientID = m_oQuote.ClientID;
                 ReturnCodes returnCode = QuickBooksMerchantServicesIntegration.QuickBooksMerchantServicesIntegration.ProcessCreditCardVoid(oPayment, true, ref sErrorMessage, m_oAppObject);
@@ -924,7 +924,7 @@ namespace ZALDETIA.CenterpointUI
                     bSuccess = false;
                 }
             }
-            else if (oPayment.PaymentType == PaymentTypes.CreditCard)
+            else if (oPayment.PaymentType == PaymentTypes.Credit)
             {
                 if (ZALDETIABox.Show(CenterpointUIResources.Strings.CreditCardVoidConfirm, this.Text, MessageBoxButtons.OKCancel) == DialogResult.OK)
                 {

@@ -387,7 +387,7 @@ namespace ZALDETIA.CenterpointUI
         /// </summary>
         public void DoSearch(bool ShowUI)
         {
-            ClientFilter oFilter = ClientFilter.filterCurrentCustomers;
+            ClientFilter oFilter = ClientFilter.ShowActive;
             // create our search list, we'll reference it later
 
 
@@ -416,7 +416,7 @@ namespace ZALDETIA.CenterpointUI
                 {
                     // None means the user did not pick a type, so no filter is added for it.
                     DealerClientType eDCValue = DealerClientTypeStatic.ConvertFromReadableString(oSearch.Attribute);
-                    if (eDCValue == DealerClientType.None)
+                    if (eDCValue == DealerClientType.NotSpecified)
                         continue;
 
                     oSearchFilter.Search = ((int)eDCValue).ToString();
@@ -498,7 +498,7 @@ namespace ZALDETIA.CenterpointUI
 
             // The list values are made by the same wrapper DoSearch compares against, so both must
             // use the same resource manager.
-            oPAI = new PropAttributeItem(String.Format(CenterpointUIResources.Strings.ClientStatusLabel, sCustomer), new EnumUIWrapper<ClientFilter>(ClientFilter.filterCurrentCustomers, CommonLibraryResources.Strings.ResourceManager).ToString());
+            oPAI = new PropAttributeItem(String.Format(CenterpointUIResources.Strings.ClientStatusLabel, sCustomer), new EnumUIWrapper<ClientFilter>(ClientFilter.ShowActive, CommonLibraryResources.Strings.ResourceManager).ToString());
             oPAI.Type = PropAttributeType.ptList;
             oPAI.ID = m_gStatusID;
             foreach (ClientFilter oCF in Enum.GetValues(typeof(ClientFilter)))

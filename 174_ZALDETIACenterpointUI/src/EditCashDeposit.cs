@@ -367,7 +367,7 @@ namespace ZALDETIA.CenterpointUI
 
             // This is set directly because assigning SelectedItem raises SelectedIndexChanged only
             // when the index actually changes.
-            butCreditCardDetails.Visible = (m_bShowCreditCardDetails && comboType.SelectedItem != null && comboType.SelectedItem.Equals(PaymentTypes.CreditCard));
+            butCreditCardDetails.Visible = (m_bShowCreditCardDetails && comboType.SelectedItem != null && comboType.SelectedItem.Equals(PaymentTypes.Credit));
             textDescription.Text = m_oWorkingCashDepositInformation.Description;
             dateTimePicker1.Value = m_oWorkingCashDepositInformation.Date;
             
@@ -383,7 +383,7 @@ namespace ZALDETIA.CenterpointUI
             string sSelected = comboType.SelectedItem == null ? null : comboType.SelectedItem.ToString();
 
             // Types are compared by name because SelectedItem is a boxed enum value.
-            bool isCreditCard = m_bShowCreditCardDetails && sSelected != null && sSelected.Equals(PaymentTypes.CreditCard.ToString());
+            bool isCreditCard = m_bShowCreditCardDetails && sSelected != null && sSelected.Equals(PaymentTypes.Credit.ToString());
 			butCreditCardDetails.Visible = isCreditCard;
 
             if (isCreditCard)

@@ -165,7 +165,7 @@ namespace ZALDETIA.CenterpointUI
 			txtDealerPrice.Text = m_oCustomSetupCharge.DealerPrice.ToString("c");
 			cboChargeType.SelectedItem = m_oCustomSetupCharge.CustomSetupChargeType;
 			chkActive.Checked = m_oCustomSetupCharge.Active;
-			chkDealerTaxable.Checked = (m_oCustomSetupCharge.DealerTaxable == ZALDETIA.CommonLibrary.TaxCalculationTypes.Taxable ? true : false);
+			chkDealerTaxable.Checked = (m_oCustomSetupCharge.DealerTaxable == ZALDETIA.CommonLibrary.TaxCalculationTypes.Yes ? true : false);
 		}
 
 		/// <summary>

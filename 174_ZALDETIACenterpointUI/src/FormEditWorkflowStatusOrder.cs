@@ -281,7 +281,7 @@ namespace ZALDETIA.CenterpointUI
             
             foreach (WorkflowStatus ws in m_alTemp)
             {
-                if (ws.StatusType == (int)WorkflowStatusType.Start)
+                if (ws.StatusType == (int)WorkflowStatusType.FirstStep)
                 {
                     ws.StatusOrder = iCount;
                     iCount++;

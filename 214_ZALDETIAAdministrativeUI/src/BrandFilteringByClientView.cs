@@ -69,7 +69,7 @@ namespace ZALDETIA.AdministrativeUI
             //clients from the dropdown
             this.cboClients.Items.Add(String.Format(Strings.SelectAClient, this.m_oAppObject.AppConfig.SystemNameClientSingular.ToLower()));
             // Only active clients are listed. Rows with a null ClientName are skipped.
-            DataSet dsClients = this.m_oAppObject.RemoteDataAccessSQL.GetAllClients(true, ClientFilter.Active);
+            DataSet dsClients = this.m_oAppObject.RemoteDataAccessSQL.GetAllClients(true, ClientFilter.ShowActive);
             ClientsList clientslist = new ClientsList();
 
             if (dsClients != null && dsClients.Tables.Count > 0)
@@ -388,7 +388,7 @@ namespace ZALDETIA.AdministrativeUI
             // 
             // ctrlCGHierarchy
             // 
-            this.ctrlCGHierarchy.ClientFilter = ClientFilter.All;
+            this.ctrlCGHierarchy.ClientFilter = ClientFilter.ShowAll;
             resources.ApplyResources(this.ctrlCGHierarchy, "ctrlCGHierarchy");
             this.ctrlCGHierarchy.Name = "ctrlCGHierarchy";
             // 

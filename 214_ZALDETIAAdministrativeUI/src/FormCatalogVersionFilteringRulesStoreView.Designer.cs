@@ -82,7 +82,7 @@ namespace ZALDETIA.AdministrativeUI
             // 
             // ctrlCGHierarchy
             // 
-            this.ctrlCGHierarchy.ClientFilter = ZALDETIA.CommonLibrary.ClientFilter.ALL;
+            this.ctrlCGHierarchy.ClientFilter = ZALDETIA.CommonLibrary.ClientFilter.ShowAll;
             resources.ApplyResources(this.ctrlCGHierarchy, "ctrlCGHierarchy");
             this.ctrlCGHierarchy.Name = "ctrlCGHierarchy";
             // 

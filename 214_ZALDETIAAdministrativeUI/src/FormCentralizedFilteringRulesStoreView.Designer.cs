@@ -75,7 +75,7 @@ namespace ZALDETIA.AdministrativeUI
             // 
             // ctrlCGHierarchy
             // 
-            this.ctrlCGHierarchy.ClientFilter = ZALDETIA.CommonLibrary.ClientFilter.ShowAllClients;
+            this.ctrlCGHierarchy.ClientFilter = ZALDETIA.CommonLibrary.ClientFilter.ShowAll;
             resources.ApplyResources(this.ctrlCGHierarchy, "ctrlCGHierarchy");
             this.ctrlCGHierarchy.Name = "ctrlCGHierarchy";
             // 

@@ -111,7 +111,7 @@ namespace ZALDETIA.AdministrativeUI
             // checking whether Items[0] is a string. TrimEnd('s') strips every trailing 's', so
             // "Stores" becomes "store".
             cboClients.Items.Add(string.Format(AdministrativeUIresources.Strings.SelectAClient, m_oAppObject.AppConfig.SystemNameClientSingular.ToLower().TrimEnd('s')));
-            System.Data.DataSet conceptJointureClients = m_oAppObject.RemoteDataAccessSQL.GetAllClients(true, ClientFilter.ShowActiveClients);
+            System.Data.DataSet conceptJointureClients = m_oAppObject.RemoteDataAccessSQL.GetAllClients(true, ClientFilter.ShowActive);
 
             ClientsList clientsFilteredList = new ClientsList();
             if (conceptJointureClients != null && conceptJointureClients.Tables.Count > 0)

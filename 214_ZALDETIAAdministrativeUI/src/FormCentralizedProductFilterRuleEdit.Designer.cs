@@ -275,7 +275,7 @@ namespace ZALDETIA.AdministrativeUI
             // 
             // ctrlCGHierarchy
             // 
-            this.ctrlCGHierarchy.ClientFilter = ZALDETIA.CommonLibrary.ClientFilter.All;
+            this.ctrlCGHierarchy.ClientFilter = ZALDETIA.CommonLibrary.ClientFilter.ShowAll;
             resources.ApplyResources(this.ctrlCGHierarchy, "ctrlCGHierarchy");
             this.ctrlCGHierarchy.Name = "ctrlCGHierarchy";
             // 

@@ -339,7 +339,7 @@ namespace ZALDETIA.AdministrativeUI
                 for (int i = ctrlCGHierarchy.iGridMembership.Rows.Count - 1; i >= 0; i--)
                 {
                     Clients client = ctrlCGHierarchy.iGridMembership.Rows[i].Tag as Clients;
-                    if (client != null && client.Status != StatusTypes.Delete)
+                    if (client != null && client.Status != StatusTypes.Deleted)
                     {
                         string integrationIDPair = client.IntegrationID + '#' + client.IntegrationID2;
                         if(clientIDList.Contains(client.ClientID) == false)

@@ -116,7 +116,7 @@ namespace ZALDETIA.AdministrativeUI
             lstAvailableFields.Items.Clear();
 
             //check the type and load the corresponding fields only if the current index of the view is the first one whichi is Project 
-            if(comboBoxViewType.SelectedItem != null && (CenterpointViewTypes) comboBoxViewType.SelectedItem == CenterpointViewTypes.Projects)
+            if(comboBoxViewType.SelectedItem != null && (CenterpointViewTypes) comboBoxViewType.SelectedItem == CenterpointViewTypes.ProjectGrid)
             {
                 // Only the Projects type has fields to offer. Any other type leaves the available
                 // list empty.
@@ -953,7 +953,7 @@ namespace ZALDETIA.AdministrativeUI
         private void dgvSelected_DragDrop(object sender, DragEventArgs e)
         {
             //check to see whether the user is using the project set up group addition or moving an existing field
-            if(comboBoxViewType.SelectedItem != null && (CenterpointViewTypes) comboBoxViewType.SelectedItem == CenterpointViewTypes.Projects)
+            if(comboBoxViewType.SelectedItem != null && (CenterpointViewTypes) comboBoxViewType.SelectedItem == CenterpointViewTypes.ProjectGrid)
             {
                 // Only a CenterPointViewFieldProjectGrid dragged from the available list can be
                 // added, and only while the Projects type is selected.

@@ -351,7 +351,7 @@ namespace WeltaRia.BaseCampDealerIntegration
                     limOut.TotalExtendedDealerPrice = totalExtendedDealerPrice;
                 }
 
-                if (quote.QuoteType == QuoteTypes.TwoStepQuote || quote.TwoStepMarginAmtPreference > 0 || quote.TwoStepMarginPctPreference > 0)
+                if (quote.QuoteType == QuoteTypes.TwoStep || quote.TwoStepMarginAmtPreference > 0 || quote.TwoStepMarginPctPreference > 0)
                 {
                     forceTwoStepPreferenceType = true;
                 }

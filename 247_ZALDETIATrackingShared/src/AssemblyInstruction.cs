@@ -19,7 +19,7 @@ namespace ZALDETIA.TrackingShared
 			m_sName = null;
 			m_sValue = null;
 			// Type starts as undefined so an instruction with no type set can be detected.
-			m_eType = InstructionTypes.undefined;
+			m_eType = InstructionTypes.None;
 		}
 
 		public int AssemblyID

@@ -34,7 +34,7 @@ namespace Suite.Tests
             PricingHelperFunctions.calcTaxable(ref taxable, true, quote);
             Assert.Equal((1000 + 30 + 500) * 0.98, taxable, 6);
 
-            quote.QuoteType = QuoteTypes.ConfigQuote;
+            quote.QuoteType = QuoteTypes.OneStep;
             PricingHelperFunctions.calcTaxable(ref taxable, quote);
             Assert.Equal((800 + 5 * 3) * 0.98, taxable, 6);
         }

@@ -77,5 +77,19 @@ namespace Suite.Tests
             DialogResult result = ZALDETIATimedMessageBox.Show("Save the quote?", "Quote", MessageBoxButtons.YesNo, ZALDETIATimedButton.No, 1);
             Assert.Equal(DialogResult.No, result);
         }
+
+        // The configurator's change tracking takes the workflows the user may run, each with its own tracker once (the
+        // workflows are listed from the enum, whose members are its values, one name each).
+        [Fact]
+        public void ChangeTrackingTakesEachRequestedWorkflowOnce()
+        {
+            var changes = new UserConfigurationChangeManager();
+            changes.InitializeTrackingWorkflows(UserConfigurationChangeWorkflows.GlobalChange | UserConfigurationChangeWorkflows.LineDefaults);
+
+            changes.StartTracking(UserConfigurationChangeWorkflows.LineDefaults);
+
+            Assert.True(changes.TrackingIsStarted(UserConfigurationChangeWorkflows.LineDefaults));
+            Assert.False(changes.TrackingIsStarted(UserConfigurationChangeWorkflows.GlobalChange));
+        }
     }
 }

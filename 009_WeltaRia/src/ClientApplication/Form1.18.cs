@@ -440,7 +440,7 @@ namespace WeltaRia.ClientApplication
                                         this.toolBarButtonCreateTemplate.Enabled = false;
                                         // Only a contract quote without child type can seed a
                                         // quote from template.
-                                        if (oQuote.ChildType == ChildQuoteTypes.none && AppObject.NetworkIsAvailable)
+                                        if (oQuote.ChildType == ChildQuoteTypes.None && AppObject.NetworkIsAvailable)
                                             toolStripButtonCreateQuoteFromTemplate.Enabled = true;
                                         break;
                                     default:
@@ -545,7 +545,7 @@ namespace WeltaRia.ClientApplication
 
                         // This repeats the contract-quote rule for quotes that have no lines,
                         // which skip the switch above.
-                        if (oQuote.Status == QuoteStatus.qsContract && oQuote.ChildType == ChildQuoteTypes.none
+                        if (oQuote.Status == QuoteStatus.qsContract && oQuote.ChildType == ChildQuoteTypes.None
                             && AppObject.NetworkIsAvailable && AppObject.AppConfig.UseQuoteTemplates)
                         {
                             toolStripButtonCreateQuoteFromTemplate.Enabled = true;

@@ -47,7 +47,7 @@ namespace WeltaRia.ClientApplication
             // This starts false. If GetReturnFormSetup fails for a return, BeforeOpenReturn is
             // never asked and the method exits with false.
             bool AllowEdit = false;
-            if (Type == ChildQuoteTypes.eReturn)
+            if (Type == ChildQuoteTypes.Return)
             {
                 // The return setup fills FormLISetup, HiddenLineIDs and the pre-return snapshot.
                 // AfterReturnForm uses that snapshot after the dialog closes.
@@ -61,7 +61,7 @@ namespace WeltaRia.ClientApplication
 
             FormLISelect LISelect = new FormLISelect(m_oProgrammingPoints, AppObject, oParentQuote, oChildQuote, HiddenLineIDs, FormLISetup);
             LISelect.Icon = this.Icon;
-            if (Type == ChildQuoteTypes.eReturn)
+            if (Type == ChildQuoteTypes.Return)
             {            
                 LISelect.Width = 840;
                 LISelect.Height = 700;
@@ -93,7 +93,7 @@ namespace WeltaRia.ClientApplication
             bool Cancelled = LISelect.DialogResult != DialogResult.OK;
             bool AcceptReturnOrCredit;
 
-            if (Type == ChildQuoteTypes.eReturn)
+            if (Type == ChildQuoteTypes.Return)
             {
                 // The return handling runs before the AfterOpenReturn programming point. Both may
                 // change Completed, and the programming point sees the value after the return

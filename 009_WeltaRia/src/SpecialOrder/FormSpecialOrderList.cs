@@ -2069,7 +2069,7 @@ namespace WeltaRia.SpecialOrder
 									break;
 								}
 							}
-							else if (oLineItem.SpecialOrderUnit && oLineItem.specialOrderStatus != ZALDETIA.CommonLibrary.Quotation.SpecialOrderStatus.SPECIALORDERERROR && oLineItem.specialOrderStatus != ZALDETIA.CommonLibrary.Quotation.SpecialOrderStatus.SPECIALORDERFINISHED) 
+							else if (oLineItem.SpecialOrderUnit && oLineItem.specialOrderStatus != ZALDETIA.CommonLibrary.Quotation.SpecialOrderStatus.Error && oLineItem.specialOrderStatus != ZALDETIA.CommonLibrary.Quotation.SpecialOrderStatus.Finished) 
 							{
 								rtnValue = false;
 								break;
@@ -2098,7 +2098,7 @@ namespace WeltaRia.SpecialOrder
 									break;
 								}
 							}
-							else if (oLineItem.SpecialOrderUnit && oLineItem.specialOrderStatus != ZALDETIA.CommonLibrary.Quotation.SpecialOrderStatus.SPECIALORDERERROR && oLineItem.specialOrderStatus != ZALDETIA.CommonLibrary.Quotation.SpecialOrderStatus.SPECIALORDERFINISHED) 
+							else if (oLineItem.SpecialOrderUnit && oLineItem.specialOrderStatus != ZALDETIA.CommonLibrary.Quotation.SpecialOrderStatus.Error && oLineItem.specialOrderStatus != ZALDETIA.CommonLibrary.Quotation.SpecialOrderStatus.Finished) 
 							{
 								rtnValue = false;
 								break;

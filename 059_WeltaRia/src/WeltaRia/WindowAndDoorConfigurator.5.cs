@@ -550,7 +550,7 @@ namespace WeltaRia
             {
                 m_ahPropertyBag.Add("DesignPoint", true);
             }
-            else if (WebContext == WebConfiguratorContext.WebCenterPointTablet)
+            else if (WebContext == WebConfiguratorContext.TabletCenterPoint)
             {
                 m_ahPropertyBag.Add(ProgrammingPointConditionCheckType.TabletCenterPoint.ToString("G"), true);
             }

@@ -341,7 +341,7 @@ namespace WeltaRia
             DateTime decEnd = DateTime.Now;
 
             Cursor.Current = Cursors.WaitCursor;
-            ZALDETIA.CommonLibrary.ConfigurationStatus TempStainedGlassStatus = ZALDETIA.CommonLibrary.ConfigurationStatus.Complete;
+            ZALDETIA.CommonLibrary.ConfigurationStatus TempStainedGlassStatus = ZALDETIA.CommonLibrary.ConfigurationStatus.CompletedNormally;
             var eResult = WeltaRia.DEC.DecDialogResults.Cancelled;
 
             Boolean bCustomProcessIfEmptyAndPromptSkipped = false;
@@ -445,7 +445,7 @@ namespace WeltaRia
                     if (bCustomProcessIfEmptyAndPromptSkipped == false)
                     {
                         decStart = DateTime.Now;
-                        decInterface = CreateDec(null, oWG, false, false, SpecialOrderStatus.No, false, false, false, iconAppIcon);
+                        decInterface = CreateDec(null, oWG, false, false, SpecialOrderStatus.None, false, false, false, iconAppIcon);
                         decForm = (System.Windows.Forms.Form)decInterface;
                         decInterface.PartsButtonVisible = oWG.ParadigmPlusAppConfig.ShowPartsButton;
 
@@ -624,7 +624,7 @@ namespace WeltaRia
                                 //don't need to do anything here. leave as is and close. 
                                 break;
                             default:
-                                oCloneLIM = ConvertWGToLIMForNewLine(oCloneLIM, wgTemp, ZALDETIA.CommonLibrary.ConfigurationStatus.Complete, true, true);
+                                oCloneLIM = ConvertWGToLIMForNewLine(oCloneLIM, wgTemp, ZALDETIA.CommonLibrary.ConfigurationStatus.CompletedNormally, true, true);
                                 if (m_ConfigAppObject != null && m_ConfigAppObject.RecordPerformanceData && ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject != null)
                                 {
                                     ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(decStart, decEnd, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.dec, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.Standard, Windowset.GetIdentifierForWindowSetList(wgTemp.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), wgTemp.DataAccess.CurrentBrandID);

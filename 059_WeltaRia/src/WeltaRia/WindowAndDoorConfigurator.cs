@@ -493,7 +493,7 @@ namespace WeltaRia
                 windowgroup = wg;
 
 
-                Lim = this.ConvertWGToLIMForNewLine(Lim, wg, ConfigurationStatus.Normal, false, true);
+                Lim = this.ConvertWGToLIMForNewLine(Lim, wg, ConfigurationStatus.CompletedNormally, false, true);
                 sXML = Lim.GetSerialization();
                 System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;
             }
@@ -562,7 +562,7 @@ namespace WeltaRia
 
             // ConvertWGToLIMForNewLine appears to be converting the WG structure into Question/Answers, and into UnitConfiguration
             clsLineItemMaster lim = new clsLineItemMaster();
-            lim = this.ConvertWGToLIMForNewLine(lim, this.Windowgroup, ConfigurationStatus.Normal, false, true);
+            lim = this.ConvertWGToLIMForNewLine(lim, this.Windowgroup, ConfigurationStatus.CompletedNormally, false, true);
             // The unit configuration is fixed before the master is returned, so the caller
             // receives a settled configuration.
             lim.EnsureUnitConfigurationFixed();
@@ -637,7 +637,7 @@ namespace WeltaRia
                 // text leaves bRetVal false and the master unconverted.
                 if (errorMessage == null || errorMessage.Trim().Length == 0)
                 {
-                    oLim = this.ConvertWGToLIMForNewLine(oLim, wg, ConfigurationStatus.Normal, false, true);
+                    oLim = this.ConvertWGToLIMForNewLine(oLim, wg, ConfigurationStatus.CompletedNormally, false, true);
                     this.windowgroup = wg;
                     bRetVal = true;
                 }
@@ -777,7 +777,7 @@ namespace WeltaRia
 
                 if (wg != null)
                 {
-                    clsLineItemMaster oResultLim = this.ConvertWGToLIMForNewLine(oParams.LineItemMaster, wg, ConfigurationStatus.Normal, false, true);
+                    clsLineItemMaster oResultLim = this.ConvertWGToLIMForNewLine(oParams.LineItemMaster, wg, ConfigurationStatus.CompletedNormally, false, true);
                     returnedLines.Add(oResultLim);
                     m_iReturnCode = WeltaRia.ConfiguratorReturnCode.Complete;
                 }

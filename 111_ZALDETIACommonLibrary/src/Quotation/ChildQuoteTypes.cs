@@ -16,7 +16,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Print,
 		Revision,
 		EngineerSpec,
-		Option = TemplateOption,
 		ServiceCallQuote = 11,
 		WorkOrderQuote = 12,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
@@ -30,7 +29,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         CloseCoupling = 19,
         Pad = 20,
 		// Named by 009 (Form1).
-		eReturn = Return, none = None, Base = 21, Change, ChangeOrder, Complaint, ContractTemplate, LinearProduct, Normal, Parent, PrimaryQuote, PurchaseOrder, Reorder, Service, Source, StdQuote,
+		Base = 21, Change, ChangeOrder, Complaint, ContractTemplate, LinearProduct, Normal, Parent, PrimaryQuote, PurchaseOrder, Reorder, Service, Source, StdQuote,
 		// appended for 078 MasterControlQoute (h078b)
 		CommercialCentralServiceChild = 35,
 		OrderService = 36,

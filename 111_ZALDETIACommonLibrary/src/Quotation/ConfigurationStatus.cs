@@ -9,19 +9,13 @@ namespace ZALDETIA.CommonLibrary
         CompletedNormally = 2,
         // 059's warm start converts its trial unit as not finished.
         Incomplete = 3,
-        // Named by the older DEC controls (243).
-        Complete = CompletedNormally,
         // Named by the configurator's screens (132).
         AccessoriesAccepted = 4,
-        // Named by the configurator's screens (132).
-        Completed = CompletedNormally,
         // Named by 059's window and door configurator (appended).
         Adding = 5,
         EngineeringRssReviewNotRequired = 6,
         Full = 7,
         NoConfiguration = 8,
-        // A line configured without a screen, complete as one configured normally.
-        Normal = CompletedNormally,
         SelectAll = 10,
         Locked = 11
     }

@@ -11,6 +11,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
         FreightPerPound,
         Other,
         // Named by 078 (CenterpointQuoteControls).
-        VendorSetupCharge = 5, LocalDBSetupCharge, Value, Percentage, ManualSetupCharge = Manual
+        VendorSetupCharge = 5, LocalDBSetupCharge, Value, Percentage
     }
 }

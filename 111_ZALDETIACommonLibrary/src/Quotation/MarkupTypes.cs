@@ -8,26 +8,18 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Markup,
 		Discount,
 		Neither,
-		// Other names the pricing code gives the price-raising direction
-		Dealer = Markup,
-		NonCataloged = Markup,
-		MarkupTypePercentage = Markup,
 		OneStep = 3,
 		PriceAfterMarkup = 4,
-		None = Neither,
 		MarkupPercent = 5,
 		CPC = 6,
-		NotSet = 7, NotApplicable = Neither,
-		Cost = 8,
+		NotSet = 7, Cost = 8,
 		List = 9,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
 		Installed = 10, MarginSpecific, MarkupSpecific, SupplyOnly,
-		// Named by 078 (CenterpointQuoteControls).
-		DML_MARKUP_DEALER = Markup, DML_MARKUP_DISCOUNT = Discount,
 		// Named by 029's pricing profile grid (its gross margin comes from the markup percent).
 		DEFAULT = 14,
         // Named by 009 (line copy).
-        DiscountType = Discount, Replace = 15, TotalMarkup = 16,
+        Replace = 15, TotalMarkup = 16,
         // Named by 078 (CenterpointQuoteControls).
         NoContactPreference = 17,
         // Named by 123 (BaseQuoteHeader).

@@ -5,8 +5,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		None,
 		InProduction,
 		Produced,
-		Unlocked = None,
-		Locked = InProduction,
 		Dupontized = Produced + 1,
 		// Named by 026 (Tracking: unlocking a line sends it back to materials planning).
 		SCHEDULED,

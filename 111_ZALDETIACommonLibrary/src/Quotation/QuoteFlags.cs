@@ -5,6 +5,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		None,
 		FollowUp,
         // Named by 009 (FormQuoteFlagMessage, project grid).
-        NoFlag = None, Red
+        Red
 	}
 }

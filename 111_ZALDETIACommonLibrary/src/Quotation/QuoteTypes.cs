@@ -29,9 +29,5 @@ namespace ZALDETIA.CommonLibrary.Quotation
         twoStepDealer = 17,
         // Named by 087 (the invoice XML creator) (appended).
         ticketConfigQuote = 18,
-        // Named by 216 (BaseCamp's quote processor): the two-step quote.
-        TwoStepQuote = TwoStep,
-        // Named by 101 (the older tax helper, where 005's PricingShared has OneStep).
-        ConfigQuote = OneStep
     }
 }

@@ -17,7 +17,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		ExtraData,
 		Finished,
 		Error,
-		Complete = Finished,
 	    // Members the business logic names (appended).
 	    ApprovedByDesksnap = 12,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
@@ -25,9 +24,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 078 (CenterpointQuoteControls).
 		Submitted = 16,
 		// Named by 009 (special order list, mass change, line copy).
-		SPECIALORDERERROR = Error, SPECIALORDERFINISHED = Finished, Quoting_Complete = 17, Final_Canceled, Canceled, NotApplicable,
-		// Named by 006 (special order screens).
-		NotSet = None,
+		Quoting_Complete = 17, Final_Canceled, Canceled, NotApplicable,
 		// Named by 006 (a cancelled special order sent back to the queue).
 		STATUS_REQUEUED = 21,
 		// Named by 078 (FormSpecialOrder: the engineering steps of a special order).
@@ -39,9 +36,5 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by the configurator's screens (132).
 		AlwaysOn = 30,
 		undefined = 31,
-		// Named by 059's window and door configurator (appended).
-		No = None,
-		// Named by 132's steps configurator (appended).
-		SpecialOrderApproved = ApprovedByDesksnap
 	}
 }

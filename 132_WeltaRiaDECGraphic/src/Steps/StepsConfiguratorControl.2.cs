@@ -156,7 +156,7 @@ namespace WeltaRia.DECGraphic.Steps
                     {
                         OnceSpecialOrderApproved = false;
 
-                        if (SpecialOrderStatus == SpecialOrderStatus.SpecialOrderApproved)
+                        if (SpecialOrderStatus == SpecialOrderStatus.ApprovedByDesksnap)
                         {
                             OnceSpecialOrderApproved = true;
                         }

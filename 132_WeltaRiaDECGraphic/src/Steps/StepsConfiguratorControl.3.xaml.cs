@@ -431,14 +431,14 @@ namespace WeltaRia.DECGraphic.Steps
                 {
                     if (!_configInfo.ConfiguratorAppConfig.TrackProductSelectionChangesForDec)
                     {
-                        _configInfo.UserConfigurationChanges.CancelTracking(UserConfigurationChangeWorkflows.ProdSelForNewSettingsWindow);
+                        _configInfo.UserConfigurationChanges.CancelTracking(UserConfigurationChangeWorkflows.ProductSelection);
                     }
 
                     // After a brand-change rebuild, earlier change-workflow tracking no longer
                     // matches the group, so it is cleared.
                     if (productListFinalStepExecuted)
                     {
-                        _configInfo.UserConfigurationChanges.ClearTracking(UserConfigurationChangeWorkflows.DecChangeWorkflowProdSel);
+                        _configInfo.UserConfigurationChanges.ClearTracking(UserConfigurationChangeWorkflows.ProductSelection);
                     }
                 }
 
@@ -630,7 +630,7 @@ namespace WeltaRia.DECGraphic.Steps
                         }
                         if (applyLineDefaults.Value && _configInfo.UserConfigurationChanges != null)
                         {
-                            List<UserConfigurationChange> userConfigChangeForBrand = _configInfo.UserConfigurationChanges.GetSuggestedChanges(UserConfigurationChangeWorkflows.DecChangeWorkflowProdSel);
+                            List<UserConfigurationChange> userConfigChangeForBrand = _configInfo.UserConfigurationChanges.GetSuggestedChanges(UserConfigurationChangeWorkflows.ProductSelection);
                             foreach (UserConfigurationChange change in userConfigChangeForBrand)
                             {
                                 if (this.WindowGroup.DataAccess.CurrentBrandID == change.BrandID)

@@ -204,18 +204,18 @@ namespace WeltaRia.DECGraphic.Steps
                         // even when a mulling action throws or the dialog is cancelled.
                         if (null != _configInfo.UserConfigurationChanges)
                         {
-                            _configInfo.UserConfigurationChanges.ResumeTracking(UserConfigurationChangeWorkflows.MonsterMull);
+                            _configInfo.UserConfigurationChanges.ResumeTracking(UserConfigurationChangeWorkflows.ChangeMull);
                             // The result of the side-by-side stacking logic decides whether the
                             // unit-mull changes are dropped or kept. It stays false when the
                             // dialog was cancelled or Clear was chosen, so tracking then simply
                             // resumes.
                             if (didCancelTracking)
                             {
-                                _configInfo.UserConfigurationChanges.CancelTracking(UserConfigurationChangeWorkflows.UnitMull);
+                                _configInfo.UserConfigurationChanges.CancelTracking(UserConfigurationChangeWorkflows.MullUnit);
                             }
                             else
                             {
-                                _configInfo.UserConfigurationChanges.ResumeTracking(UserConfigurationChangeWorkflows.UnitMull);
+                                _configInfo.UserConfigurationChanges.ResumeTracking(UserConfigurationChangeWorkflows.MullUnit);
                             }
                         }
                     }
@@ -321,16 +321,16 @@ namespace WeltaRia.DECGraphic.Steps
             // Tracking is only resumed when this session paused it for a mull. If the nested
             // session ended in the Mull context, its unit-mull changes are kept; otherwise they
             // are cancelled.
-            if (_configInfo.UserConfigurationChanges != null && _configInfo.UserConfigurationChanges.TrackingIsPaused(UserConfigurationChangeWorkflows.UnitMull | UserConfigurationChangeWorkflows.MonsterMull) && subconfContextInfo.OriginalContext == ConfigurationSessionContexts.Mull)
+            if (_configInfo.UserConfigurationChanges != null && _configInfo.UserConfigurationChanges.TrackingIsPaused(UserConfigurationChangeWorkflows.MullUnit | UserConfigurationChangeWorkflows.ChangeMull) && subconfContextInfo.OriginalContext == ConfigurationSessionContexts.Mull)
             {
-                _configInfo.UserConfigurationChanges.ResumeTracking(UserConfigurationChangeWorkflows.MonsterMull);
+                _configInfo.UserConfigurationChanges.ResumeTracking(UserConfigurationChangeWorkflows.ChangeMull);
                 if (ConfigurationSessionContexts.Mull == stepsConfiguratorControl.Context)
                 {
-                    _configInfo.UserConfigurationChanges.ResumeTracking(UserConfigurationChangeWorkflows.UnitMull);
+                    _configInfo.UserConfigurationChanges.ResumeTracking(UserConfigurationChangeWorkflows.MullUnit);
                 }
                 else
                 {
-                    _configInfo.UserConfigurationChanges.CancelTracking(UserConfigurationChangeWorkflows.UnitMull);
+                    _configInfo.UserConfigurationChanges.CancelTracking(UserConfigurationChangeWorkflows.MullUnit);
                 }
             }
 

@@ -189,9 +189,9 @@ namespace WeltaRia.DECGraphic.Steps
                 }
                 else
                 {
-                    this._configInfo.UserConfigurationChanges.CancelTracking(UserConfigurationChangeWorkflows.Editing);
-                    this._configInfo.UserConfigurationChanges.FinishAndProcessTracking(UserConfigurationChangeWorkflows.ChangeOrder);
-                    this._configInfo.UserConfigurationChanges.StartTracking(UserConfigurationChangeWorkflows.ChangeOrder);
+                    this._configInfo.UserConfigurationChanges.CancelTracking(UserConfigurationChangeWorkflows.Configurator);
+                    this._configInfo.UserConfigurationChanges.FinishAndProcessTracking(UserConfigurationChangeWorkflows.ProductChanged);
+                    this._configInfo.UserConfigurationChanges.StartTracking(UserConfigurationChangeWorkflows.ProductChanged);
                 }
             }
             // Soft stops are cleared before conversion so they are not carried into the saved
@@ -201,7 +201,7 @@ namespace WeltaRia.DECGraphic.Steps
             if (this.Context == ConfigurationSessionContexts.AddNewLine)
             {
                 Convertor convertor = this.GetConvertor();
-                lineItemMaster = convertor.ConvertWGToLIMForNewLine(this.NextLIM, this.WindowGroup, ConfigurationStatus.Complete, this._configInfo.CenterpointAppConfig, this._configInfo.IsDealerQuoteLine, this._configInfo.KeepOverrideDealerPricing, this._configInfo.KeepOverrideCustomerPricing, this._configInfo.VersionInfo, new Action<clsLineItemMaster>(this.ShowSpecialOrderForm), DecGraphicResources.Strings.SpecialDescription, this._configInfo.NextMinorLineNumber, this.CompletedInitialConfigurationMethod, true);
+                lineItemMaster = convertor.ConvertWGToLIMForNewLine(this.NextLIM, this.WindowGroup, ConfigurationStatus.CompletedNormally, this._configInfo.CenterpointAppConfig, this._configInfo.IsDealerQuoteLine, this._configInfo.KeepOverrideDealerPricing, this._configInfo.KeepOverrideCustomerPricing, this._configInfo.VersionInfo, new Action<clsLineItemMaster>(this.ShowSpecialOrderForm), DecGraphicResources.Strings.SpecialDescription, this._configInfo.NextMinorLineNumber, this.CompletedInitialConfigurationMethod, true);
                 // The converted line keeps the preallocated ID from NextLIM, so references that
                 // were built against NextLIM still match.
                 lineItemMaster.LineItemMasterID = this.NextLIM.LineItemMasterID;
@@ -215,7 +215,7 @@ namespace WeltaRia.DECGraphic.Steps
             else if (this.Context == ConfigurationSessionContexts.EditQuote || this.Context == ConfigurationSessionContexts.AddOrderOptions || this.Context == ConfigurationSessionContexts.EditOrderOptions)
             {
                 Convertor convertor = this.GetConvertor();
-                lineItemMaster = convertor.ConvertWGToLIMForEditLine(this.NextLIM, this.WindowGroup, ConfigurationStatus.Complete, this._configInfo.CenterpointAppConfig, this._configInfo.KeepOverrideDealerPricing, this._configInfo.KeepOverrideCustomerPricing, this._configInfo.VersionInfo, new Action<clsLineItemMaster>(this.ShowSpecialOrderForm), DecGraphicResources.Strings.SpecialDescription, this._configInfo.NextMinorLineNumber, this.CompletedInitialConfigurationMethod, new Action<clsLineItemMaster>(this.DisplayWarrantyInfo));
+                lineItemMaster = convertor.ConvertWGToLIMForEditLine(this.NextLIM, this.WindowGroup, ConfigurationStatus.CompletedNormally, this._configInfo.CenterpointAppConfig, this._configInfo.KeepOverrideDealerPricing, this._configInfo.KeepOverrideCustomerPricing, this._configInfo.VersionInfo, new Action<clsLineItemMaster>(this.ShowSpecialOrderForm), DecGraphicResources.Strings.SpecialDescription, this._configInfo.NextMinorLineNumber, this.CompletedInitialConfigurationMethod, new Action<clsLineItemMaster>(this.DisplayWarrantyInfo));
                 convertor.SaveAssessmentToConfiguredLine(lineItemMaster, this._assessmentWindowGroup, this._configInfo.VersionInfo, this.WindowGroup, this._configInfo.UpdateAssessmentBasedOnConfiguration);
                 convertor.SaveTouchQuoteGridToConfiguredLine(lineItemMaster, this.WindowGroup, this.NumericDisplayParameters);
                 // An edit carries the special-order approval flag back to the session, which is

@@ -442,7 +442,7 @@ namespace WeltaRia.DECGraphic.Steps {
                 // clear itself is not recorded as a user change.
                 if (_configInfo.UserConfigurationChanges != null) {
                     _configInfo.UserConfigurationChanges.CancelTracking(UserConfigurationChangeWorkflows.ClearAnswers);
-                    _configInfo.UserConfigurationChanges.ClearTracking(UserConfigurationChangeWorkflows.ResetAnswers);
+                    _configInfo.UserConfigurationChanges.ClearTracking(UserConfigurationChangeWorkflows.ClearAnswers);
                 }
 
                 // Without product selection questions there is nothing to go back to, so only the

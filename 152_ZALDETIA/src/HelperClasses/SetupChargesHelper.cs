@@ -42,22 +42,22 @@ namespace ZALDETIA.HelperClasses
       {
         switch (sc.DealerTaxable)
         {
-          case TaxCalculationTypes.NoCharge:
+          case TaxCalculationTypes.No:
             sc.SetDealerTax1(0.0);
             sc.SetDealerTax2(0.0);
             break;
 
-          case TaxCalculationTypes.TaxCharge:
+          case TaxCalculationTypes.Yes:
             sc.SetDealerTax1(quote.Tax3);
             sc.SetDealerTax2(quote.Tax4);
             break;
 
-          case TaxCalculationTypes.NoCharge1TaxCharge:
+          case TaxCalculationTypes.Tax1Only:
             sc.SetDealerTax1(quote.Tax3);
             sc.SetDealerTax2(0.0);
             break;
 
-          case TaxCalculationTypes.NoCharge2TaxCharge:
+          case TaxCalculationTypes.Tax2Only:
             sc.SetDealerTax1(0.0);
             sc.SetDealerTax2(quote.Tax4);
             break;

@@ -473,7 +473,7 @@ namespace ZALDETIA.HelperClasses {
 				foreach (clsLineItem l in lim.LineItems) {
 					if (LineItemHelper.UseShipDateForLine(appObject, l)) {
 						if (l.ShipDate != DateTime.MinValue) {
-							if (l.productionStatus == ProductionStatus.Unlocked && (l.ConfiguratorType == ConfiguratorTypes.Configurator || l.ConfiguratorType == ConfiguratorTypes.NewModel || l.ConfiguratorType == ConfiguratorTypes.NoConfigurator || l.ConfiguratorType == ConfiguratorTypes.FlatMaterial)) {
+							if (l.productionStatus == ProductionStatus.None && (l.ConfiguratorType == ConfiguratorTypes.Configurator || l.ConfiguratorType == ConfiguratorTypes.NewModel || l.ConfiguratorType == ConfiguratorTypes.NoConfigurator || l.ConfiguratorType == ConfiguratorTypes.FlatMaterial)) {
 								// The earliest allowed date is today plus the configured number of
 								// days, raised to the lead time for priced configurator lines. For
 								// example, with 5 days and a lead time of 12, the earliest allowed
@@ -1327,7 +1327,7 @@ namespace ZALDETIA.HelperClasses {
 		public static bool AllLinesLockedForProduction(clsQuotation quote) {
 			foreach (clsLineItemMaster lim in quote.LineItemMasters) {
 				foreach (clsLineItem line in lim.LineItems) {
-					if (line.productionStatus == ProductionStatus.Unlocked) {
+					if (line.productionStatus == ProductionStatus.None) {
 						return false;
 					}
 				}

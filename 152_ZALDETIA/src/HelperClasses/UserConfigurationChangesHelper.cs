@@ -27,7 +27,7 @@ namespace ZALDETIA.HelperClasses
                 changesManager = new UserConfigurationChangeManager();
                 changesManager.InitializeTrackingWorkflows(requestedWorkflows);
 
-                if (requestedWorkflows.HasFlag(UserConfigurationChangeWorkflows.DefaultsSuggested) && quote != null)
+                if (requestedWorkflows.HasFlag(UserConfigurationChangeWorkflows.LineDefaults) && quote != null)
                 {
                     // Suggestions are fetched only when a quote exists; a null function or null
                     // result leaves the suggestions null.
@@ -48,7 +48,7 @@ namespace ZALDETIA.HelperClasses
             // Does nothing unless the manager, quote and callback are all present.
             if (changesManager != null && quote != null && updateSuggestionsAction != null)
             {
-                updateSuggestionsAction(changesManager.GetSuggestedChanges(UserConfigurationChangeWorkflows.DefaultsSuggested));
+                updateSuggestionsAction(changesManager.GetSuggestedChanges(UserConfigurationChangeWorkflows.LineDefaults));
             }
         }
 
@@ -61,16 +61,16 @@ namespace ZALDETIA.HelperClasses
             if (requestedWorkflow != UserConfigurationChangeWorkflows.None)
             {
                 // Suggestions has global security restrictions
-                if (requestedWorkflow.HasFlag(UserConfigurationChangeWorkflows.DefaultsSuggested) && appObject.User.ValidateSecurity("DisableSettingDefaultOptionsFromConfigurator"))
+                if (requestedWorkflow.HasFlag(UserConfigurationChangeWorkflows.LineDefaults) && appObject.User.ValidateSecurity("DisableSettingDefaultOptionsFromConfigurator"))
                 {
-                    requestedWorkflow &= ~UserConfigurationChangeWorkflows.DefaultsSuggested;
+                    requestedWorkflow &= ~UserConfigurationChangeWorkflows.LineDefaults;
                 }
 
                 // Global change workflow is enabled from the configurator by its flag or by global security
-                if (requestedWorkflow.HasFlag(UserConfigurationChangeWorkflows.ChangesForGlobalOffered) && !forAssessment && !appObject.AppConfig.EnableGlobalChangeFromConfigurator &&
+                if (requestedWorkflow.HasFlag(UserConfigurationChangeWorkflows.GlobalChange) && !forAssessment && !appObject.AppConfig.EnableGlobalChangeFromConfigurator &&
                     !appObject.User.ValidateSecurity("EnableGlobalChangeFromConfigurator"))
                 {
-                    requestedWorkflow &= ~UserConfigurationChangeWorkflows.ChangesForGlobalOffered;
+                    requestedWorkflow &= ~UserConfigurationChangeWorkflows.GlobalChange;
                 }
             }
 

@@ -898,7 +898,7 @@ namespace WeltaRia
             }
 
             // Any follow-up flag blocks ordering until it is cleared.
-            if (oQuote.QuoteFlag != QuoteFlags.NoFlag)
+            if (oQuote.QuoteFlag != QuoteFlags.None)
             {
                 ZALDETIABox.Show(Strings.ThisQuotationHasBeenFlaggedForFollowUpPleaseClearTheFlagBeforeOrdering, Strings.Notification, MessageBoxButtons.OK);
                 return false;

@@ -32,7 +32,7 @@ namespace ZALDETIA.GlobalChanges
         private bool m_bApplyToCustInstall;
         private bool m_bApplyToDlrInstall;
         private AProgrammingPoints m_oProgrammingPoints;
-        private MarkupTypes m_eMarkupType = MarkupTypes.None;
+        private MarkupTypes m_eMarkupType = MarkupTypes.Neither;
 
         public PricingGlobalChanges(ZALDETIA.IDataAccess.IDataAccess da, clsQuotation oQ, clsUser User, bool EnableTaxes, clsApplicationConfiguration AppConfig, AProgrammingPoints oPP)
         {
@@ -755,7 +755,7 @@ namespace ZALDETIA.GlobalChanges
             {
                 // Customer margins are checked against the quote's stored markup type. A failure
                 // returns before any dealer field is parsed.
-                if (!CustomerMarginsValid(oQuote, oQuote.MarkupType, oPriceChanges, priceFields, oDA, MarkupTypes.None))
+                if (!CustomerMarginsValid(oQuote, oQuote.MarkupType, oPriceChanges, priceFields, oDA, MarkupTypes.Neither))
                 {
                     return false;
                 }

@@ -105,7 +105,7 @@ namespace ZALDETIA.QuotePreferences
 
             // When there is no markup type, the multiplier is hidden and the pricing panel moves
             // up into its place.
-            if (m_eMarkupType == MarkupTypes.None)
+            if (m_eMarkupType == MarkupTypes.Neither)
             {
                 pnlMultiplier.Visible = false;
                 pnlPricing.Top = pnlMultiplier.Top;
@@ -727,7 +727,7 @@ namespace ZALDETIA.QuotePreferences
             if (m_bCPCUser || m_bCorporateAccountUser)
             {
                 m_bAlwaysLabelAsMarkup = true;
-                SwitchMarkupOrDiscount(MarkupTypes.None);
+                SwitchMarkupOrDiscount(MarkupTypes.Neither);
             }
 
             m_eDefaultPricingType = MarkupTypes.Markup;
@@ -791,7 +791,7 @@ namespace ZALDETIA.QuotePreferences
             txtLaborPct.Text = "0";
             comboFreightTaxable.SelectedItem = PrefsGlobalChangesResources.Strings.False;
             comboLaborTaxable.SelectedItem = PrefsGlobalChangesResources.Strings.False;
-            SetComboPricingTypeSelection(MarkupTypes.None);
+            SetComboPricingTypeSelection(MarkupTypes.Neither);
             ResetPricing();
         }
 
@@ -819,7 +819,7 @@ namespace ZALDETIA.QuotePreferences
             // Selecting None first makes the final selection at the end of this method a change
             // for any other type. SelectedIndexChanged then runs and updates the labels, the
             // gross-margin box and m_eMarkupType.
-            SetComboPricingTypeSelection(MarkupTypes.None);
+            SetComboPricingTypeSelection(MarkupTypes.Neither);
             float fVal;
             double dVal;
             MarkupTypes eMarkupType = m_ePrefType == PreferenceTypes.Client ? m_oCD.MarkupType : m_oPreferences.MarkupType;
@@ -900,7 +900,7 @@ namespace ZALDETIA.QuotePreferences
 
                     if (m_bTwoStepUser || m_bCPCUser || m_bCorporateAccountUser)
                     {
-                        SetComboPricingTypeSelection(MarkupTypes.None);
+                        SetComboPricingTypeSelection(MarkupTypes.Neither);
                         comboPricingType.Enabled = false;
                     }
                     break;

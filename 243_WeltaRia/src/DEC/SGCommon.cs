@@ -231,22 +231,22 @@ namespace WeltaRia.DEC
 			{
 				// Complete is added only once. Offering it also moves the configuration to
 				// Complete.
-				if ( !m_oPAIConfStatus.Values.Contains( ConfigurationStatus.Complete.ToString() ))
+				if ( !m_oPAIConfStatus.Values.Contains( ConfigurationStatus.CompletedNormally.ToString() ))
 				{
-					m_oPAIConfStatus.Values.Add( ConfigurationStatus.Complete.ToString() );
-					oSG.Status = ConfigurationStatus.Complete;
+					m_oPAIConfStatus.Values.Add( ConfigurationStatus.CompletedNormally.ToString() );
+					oSG.Status = ConfigurationStatus.CompletedNormally;
 					m_oPAIConfStatus.Attribute = oSG.Status.ToString();
 					propControl1.Refresh();
 				}
 			}
 			else
 			{
-				if ( m_oPAIConfStatus.Values.Contains( ConfigurationStatus.Complete.ToString() ))
+				if ( m_oPAIConfStatus.Values.Contains( ConfigurationStatus.CompletedNormally.ToString() ))
 				{
-					m_oPAIConfStatus.Values.Remove( ConfigurationStatus.Complete.ToString() );
+					m_oPAIConfStatus.Values.Remove( ConfigurationStatus.CompletedNormally.ToString() );
 					// The status drops to Incomplete only if it was Complete. Any other status
 					// stays as it is.
-					if ( oSG.Status == ConfigurationStatus.Complete )
+					if ( oSG.Status == ConfigurationStatus.CompletedNormally )
 					{
 						oSG.Status = ConfigurationStatus.Incomplete;
 					}

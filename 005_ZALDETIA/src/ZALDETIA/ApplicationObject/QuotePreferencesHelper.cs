@@ -147,7 +147,7 @@ namespace ZALDETIA.ApplicationObject
 					currentPreferences.Merge(appObject.LocalDataAccess.GetUserPreferences());
 
 				// don't repopulate markup type if we overrode it
-				if (currentPreferences.MarkupType != MarkupTypes.NotApplicable)
+				if (currentPreferences.MarkupType != MarkupTypes.Neither)
 					quote.MarkupType = currentPreferences.MarkupType;
 
 				// Set after the merge so the merged user preferences cannot replace the caller's

@@ -1,5 +1,5 @@
 // ClientFilter: missing from the first commit; written from its callers (IDataAccess.GetAllClients/GetClientsForUser,
-// 106 and 121 filter the client list by it). Several names of one filter share its value.
+// 106 and 121 filter the client list by it).
 namespace ZALDETIA.CommonLibrary
 {
     public enum ClientFilter
@@ -9,18 +9,7 @@ namespace ZALDETIA.CommonLibrary
         ShowInactive = 2,
         ProspectiveClients = 3,
         ActiveAndProspectiveClients = 4,
-        None = ShowAll,
-        AllClients = ShowAll,
-        AllActiveInactive = ShowAll,
-        ActiveInactive = ShowAll,
-        ActiveOnly = ShowActive,
-        ActiveClientsOnly = ShowActive,
-        ActiveClients = ShowActive,
-        InactiveOnly = ShowInactive,
-        filterCurrentCustomers = ShowActive,
         // Names the administrative screens (214) use.
-        All = ShowAll, ALL = ShowAll, ShowAllClients = ShowAll, NoFilter = ShowAll,
-        Active = ShowActive, ShowActiveClients = ShowActive,
         USER = 5,
         Store = 6,
         Client = 7,
