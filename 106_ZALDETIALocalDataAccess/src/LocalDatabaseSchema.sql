@@ -205,7 +205,7 @@ CREATE TABLE CustomerPriceItems (
     TieredDiscountType INT, AutoApply BIT
 );
 CREATE TABLE CustomerPriceItemsTranslations (LCID INT, ID GUID, Description TEXT);
-CREATE TABLE CustomLineTypes (ID GUID, Name TEXT, AllowNegative BIT);
+CREATE TABLE CustomLineTypes (ID INT, Name TEXT, AllowNegative INT);
 CREATE TABLE CustomSetupCharges (
     ID GUID, Name TEXT, Description TEXT, ListPrice REAL, DealerPrice REAL, CustomSetupChargeType INT, Active BIT, Deleted BIT,
     DealerTaxable INT

@@ -659,12 +659,15 @@ namespace ZALDETIA.ManualLineConfigurator
                 // lower-cased first so the match ignores case. For example, PKPath "C:\App\PK"
                 // with PrivatePath "\PK" gives "c:\app", so the database is looked for at
                 // "c:\app\centerpoint.sdf". The result stays lower case, which Windows paths
-                // accept.
+                // accept. Without an .sdf or .mdb it is the SQLite file the program makes (as the application
+                // configuration names it).
                 string sBasePath = spkpath.ToLower().Replace(sprivatepath.ToLower(), "");
                 if (System.IO.File.Exists(sBasePath + "\\centerpoint.sdf"))
                     m_sDatabasePath = sBasePath + "\\centerpoint.sdf";
-                else
+                else if (System.IO.File.Exists(sBasePath + "\\centerpoint.mdb"))
                     m_sDatabasePath = sBasePath + "\\centerpoint.mdb";
+                else
+                    m_sDatabasePath = sBasePath + "\\centerpoint.db3";
             }
  
             //Get membership info from user object serialization
@@ -1201,16 +1204,16 @@ namespace ZALDETIA.ManualLineConfigurator
         }
 	    
 	    /// <summary>
-	    /// Every line whose type is ManualLine is flagged for update. Lines of other types are not
-	    /// flagged, but their children are searched. Children under a ManualLine line are never
-	    /// visited.
+	    /// Every value add line (ValueAdd, another configurator's line) is flagged, so the configurator call has
+	    /// its own configurator update it against its parent. Lines of other types, the manual line itself among them,
+	    /// are not flagged, but their children are searched. Children under a value add are never visited.
 	    /// </summary>
 	    private void SetUpdateLineOnValueAdds(ref clsLineItemMaster oLIM) 
 	    {
             //foreach line item is a value add
             foreach (clsLineItem oLI in oLIM.LineItems)
             {
-                if (oLI.ConfiguratorType == ConfiguratorTypes.ManualLine)
+                if (oLI.ConfiguratorType == ConfiguratorTypes.ValueAdd)
                 {
                     oLI.UpdateLine = true;
                 }
@@ -1226,7 +1229,7 @@ namespace ZALDETIA.ManualLineConfigurator
             //foreach line item is a value add
             foreach (clsLineItem oValueAdd in (List<clsLineItem>)oLI.LineItems)
             {
-                if (oValueAdd.ConfiguratorType == ConfiguratorTypes.ManualLine)
+                if (oValueAdd.ConfiguratorType == ConfiguratorTypes.ValueAdd)
                 {
                     oValueAdd.UpdateLine = true;
                 }
