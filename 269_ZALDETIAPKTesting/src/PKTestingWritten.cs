@@ -49,7 +49,7 @@ namespace ZALDETIA.PKTesting
         public ArrayList alPK2CustomerMods { get; set; }
         public PricingErrorList PricingErrors { get; set; }
         public int PK1PriceErrorsCount { get; set; }
-        public string PricingMessage { get; set; }
+        public string PricingMessage { get; set; } = string.Empty;
         public string PricingMessageCustomer { get; set; }
 
         public byte[] BomSavedResult { get; set; }
