@@ -193,7 +193,6 @@ namespace ZALDETIA.PKTesting
             xmlWriterNew.WriteEndElement();
             xmlWriterNew.WriteEndElement();
             xmlWriterNew.WriteEndElement();
-            xmlWriterNew.WriteEndElement();
             // Flush and close before reading the builder, or the buffered tail of the document
             // would be missing from the string.
             xmlWriterNew.Flush();
