@@ -175,12 +175,12 @@ namespace ZALDETIA.ApplicationPrefs
                 : new System.Collections.Generic.Dictionary<string, bool>();
         }
 
-        private const string LocalFileName = "ApplicationPreferences.xml";
+        private const string LocalFileName = "Properties.xml";    // the name and root the Autoloader reads (129, 124)
 
         /// <summary>Writes the preferences to this machine's copy in PreferencesDirectory.</summary>
         public void Save()
         {
-            File.WriteAllText(PreferencesDirectory + LocalFileName, GetSerialization());
+            File.WriteAllText(PreferencesDirectory + LocalFileName, GetSerialization("AppPreferences"));
         }
 
         /// <summary>When PreferencesDirectory is no longer previousDirectory, reads the copy kept there, if any.</summary>
@@ -197,9 +197,16 @@ namespace ZALDETIA.ApplicationPrefs
 
         public string GetSerialization()
         {
+            return GetSerialization("applicationpreferences");
+        }
+
+        /// <summary>The preferences under the root element rootName: the user's serialization names it applicationpreferences,
+        /// the copy beside the program AppPreferences, the root the Autoloader reads.</summary>
+        private string GetSerialization(string rootName)
+        {
             StringWriter oWriter = new StringWriter();
             XmlWriter w = XmlWriter.Create(oWriter, XmlSettingHelper.GetSettings());
-            w.WriteStartElement("applicationpreferences");
+            w.WriteStartElement(rootName);
             w.WriteElementString("DefaultStartTab", DefaultStartTab.ToString());
             w.WriteElementString("AlwaysUseConfigDefaultTab", AlwaysUseConfigDefaultTab.ToString());
             w.WriteElementString("LineItemControlView", LineItemControlView.ToString());

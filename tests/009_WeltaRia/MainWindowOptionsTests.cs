@@ -55,7 +55,7 @@ namespace Suite.Tests
             Assert.Equal("1", shownLimit);
             Assert.Equal(2, languages.Length);
             var stored = new System.Xml.XmlDocument();
-            stored.Load(Path.Combine(dir, "ApplicationPreferences.xml"));
+            stored.Load(Path.Combine(dir, "Properties.xml"));
             Assert.Equal("True", stored.DocumentElement["CheckForUpdatesOnLogoff"].InnerText);
             Assert.Equal("1", stored.DocumentElement["OpenQuoteLimit"].InnerText);
             form.Close();

@@ -129,7 +129,7 @@ namespace Suite.Tests
 
             Assert.True(form.IsDisposed);
             var stored = new System.Xml.XmlDocument();
-            stored.Load(Path.Combine(dir, "ApplicationPreferences.xml"));
+            stored.Load(Path.Combine(dir, "Properties.xml"));
             Assert.Equal("<Project>Project</Project>", stored.DocumentElement["ProjectsXML"].InnerText);
         }
 

@@ -46,10 +46,12 @@ namespace Suite.Tests
             return oServer;
         }
 
-        private static int RunAutoloader(string sFolder, string sArguments)
+        private static int RunAutoloader(string sFolder, string sArguments, string sLanguage = null)
         {
             ProcessStartInfo oStart = new ProcessStartInfo("mono", "Autoloader.exe " + sArguments) { WorkingDirectory = sFolder, UseShellExecute = false };
             oStart.EnvironmentVariables["MONO_IOMAP"] = "all";
+            if (sLanguage != null)
+                oStart.EnvironmentVariables["LANG"] = sLanguage;
             using (Process oProcess = Process.Start(oStart))
             {
                 Assert.True(oProcess.WaitForExit(120000));
@@ -86,6 +88,25 @@ namespace Suite.Tests
                 Assert.Equal("version 2", File.ReadAllText(Path.Combine(sFolder, "Data", "prices.txt")));
                 // The whole update completes: the schema file finds the new local database up to date.
                 Assert.Contains("All updates completed successfully", File.ReadAllText(Path.Combine(sFolder, "autoloader.log")));
+            }
+            finally { oServer.Kill(); Directory.Delete(sFolder, true); }
+        }
+
+        // The language the user picked in the client's Tools > Options, which the client stores with its preferences beside
+        // the program, is the Autoloader's culture too, whatever the machine's locale (C here, the invariant culture): its
+        // log stamps its times as English (United States) does.
+        [Fact]
+        public void TheLanguageTheClientStoredIsTheAutoloadersCulture()
+        {
+            string sFolder = MakeInstallFolder(), sServer;
+            Process oServer = StartServer(sFolder, out sServer);
+            try
+            {
+                ZALDETIA.ApplicationPrefs.ApplicationPrefs.PreferencesDirectory = sFolder + Path.DirectorySeparatorChar;
+                new ZALDETIA.ApplicationPrefs.ApplicationPrefs(ZALDETIA.CommonLibrary.QuoteTabs.LineItems, false, ZALDETIA.CommonLibrary.LineItemControlViews.Full,
+                    true, 200) { InterfaceCulture = new System.Globalization.CultureInfo(1033) }.Save();
+                Assert.Equal(5, RunAutoloader(sFolder, "dealer s3cret NONE silentmode", "C"));
+                Assert.Matches(@"^\[\d+/\d+/\d{4} \d+:\d\d:\d\d [AP]M\]", File.ReadAllText(Path.Combine(sFolder, "autoloader.log")));
             }
             finally { oServer.Kill(); Directory.Delete(sFolder, true); }
         }

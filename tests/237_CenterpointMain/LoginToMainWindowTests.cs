@@ -149,7 +149,7 @@ namespace Suite.Tests
             {
                 var preferences = new ZALDETIA.ApplicationPrefs.ApplicationPrefs(ZALDETIA.CommonLibrary.QuoteTabs.LineItems, false,
                     ZALDETIA.CommonLibrary.LineItemControlViews.Full, true, 200) { InterfaceCulture = new System.Globalization.CultureInfo(1033) };
-                File.WriteAllText(Path.Combine(folder, "ApplicationPreferences.xml"), preferences.GetSerialization());
+                File.WriteAllText(Path.Combine(folder, "Properties.xml"), preferences.GetSerialization());
                 Assert.True(StartAndWaitForWindow(folder, "dealer s3cret runcenterpoint", WeltaRia.CenterpointResources.Strings.StartPageTabName));
                 Assert.Matches(@"\[\d+/\d+/\d{4} \d+:\d\d:\d\d [AP]M\]", File.ReadAllText(Path.Combine(folder, "UserSync.log")));
             }

@@ -292,6 +292,7 @@ namespace ZALDETIA.Autoloader
                         // An LCID the system does not support throws here; the catch below turns
                         // that into errorMessage.
                         Application.CurrentCulture = new CultureInfo(id);
+                        Thread.CurrentThread.CurrentCulture = Application.CurrentCulture;    // under Mono the setter above leaves the thread's culture as it was
                         // The UI culture decides which localized resources load, so it is kept the
                         // same as the formatting culture.
                         Thread.CurrentThread.CurrentUICulture = Application.CurrentCulture;
