@@ -249,14 +249,13 @@ namespace WeltaRia.SplashScreen
             // otherwise.
             returnValue = AutoloaderManager.CheckForUpdates(callback, this.m_rootDirectory, this.oUser.SessionCookie.SessionID, this.appConfig.RemoteServer1.TrimEnd('/'), this.appConfig.AutoloaderService, this.appConfig.SecureService, this.oUser.UserID, this.AllowBackgroundAutoloader, this.m_eAppl == AuthApplications.Calnovio ? "Calnovio" : null, appConfig.SkipAutoLoaderUpdate, this.m_bShowUI, out bAutoloaderComplete, out customDb, this.oUser.SessionCookie, this.oUser.UserName, this.oUser.Password);
 
-            // The run may have brought the databases (the reporting one on a new installation): the local data access
-            // the login goes on with looks them up again.
-            if (bAutoloaderComplete)
-                this.m_LDA.Initialize(this.m_oAppObject.AppConfig.LocalUserDatabase);
-
             // do not block user if Autoloader fails. Log them in so they can protect their data and then try to update when new connection is obtained. 
             if (bAutoloaderComplete)
             {
+                // The run may have brought the databases (the reporting one on a new installation): the local data access
+                // the login goes on with looks them up again.
+                this.m_LDA.Initialize(this.m_oAppObject.AppConfig.LocalUserDatabase);
+
                 switch (returnValue)
                 {
                     case AutoloaderAction.SkipAll:
