@@ -1231,7 +1231,7 @@ namespace WeltaRia.BusinessLogic
 
         /// <summary>
         /// Records an answer edit so it can later be applied across lines (GlobalChange) and,
-        /// outside subconfigurators, to future lines (ApplyToFuture). Each guard returns early, so
+        /// outside subconfigurators, to future lines (LineDefaults). Each guard returns early, so
         /// nothing is tracked unless every condition passes and at least one workflow stays active.
         /// </summary>
         public static void TrackEditsForGlobalChanges(UserConfigurationChangeManager userConfigurationChanges, MultiBrandDataAccess allDataAccess,
@@ -1252,7 +1252,7 @@ namespace WeltaRia.BusinessLogic
                 return;
             }
             var workflows = UserConfigurationChangeWorkflows.GlobalChange;
-            // ApplyToFuture is only offered in the main configurator and never for
+            // LineDefaults is only offered in the main configurator and never for
             // differs-breakout or product selection questions; those edits can only be tracked as
             // global changes.
             if (!inSubConfigurator && !selectedQuestionInformation.IsDiffersBreakoutQuestion && !isProductSelectionChange)

@@ -176,7 +176,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 {
                     case ClientFilter.ShowActive:
                         cmd.Parameters.AddWithValue("@Status", Convert.ToInt32(StatusTypes.IsActive));
-                        // A NULL status counts as active here, but not in the ActiveInactive case,
+                        // A NULL status counts as active here, but not in the ShowAll case,
                         // which matches only the two explicit values.
                         sSql += "WHERE (Clients.Status IS NULL OR Clients.Status = @Status) ";
                         break;

@@ -244,7 +244,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                 // The filter text is joined onto the base query. The user query already has a
                 // WHERE, so it is extended with AND. The all-clients query has none, so it starts
-                // one. ClientFilter.ShowAll adds nothing.
+                // one. A filter no case names adds nothing.
                 switch (filter)
                 {
                     case ClientFilter.ShowActive:

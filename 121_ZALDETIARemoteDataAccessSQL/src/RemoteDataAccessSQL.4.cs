@@ -693,7 +693,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         oCommand.Parameters.AddWithValue("@GetGroupName", (doBilling || checkForSubAccounts));
                         oCommand.Parameters.AddWithValue("@GetBillingInfo", doBilling);
                         oCommand.Parameters.AddWithValue("@GetSubaccountInfo", checkForSubAccounts);
-                        // Any filter other than ActiveClientsOnly includes inactive clients.
+                        // Any filter other than ShowActive includes inactive clients.
                         oCommand.Parameters.AddWithValue("@GetInactiveClients", ClientFilter.ShowActive != filter);
                         oCommand.Parameters.AddWithValue("@GetSetShipAddressDefaults", searchShipAddresses);
 
@@ -832,7 +832,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		public override DataSet GetAllClients(bool IsManufacturer)
 		{
             // A filter value of 0 is whatever ClientFilter member has value 0, and it is compared
-            // against ActiveClientsOnly.
+            // against ShowActive.
             return MasterGetAllClients(IsManufacturer, 0, null, false, false, false, System.Guid.Empty, false);
 		}
     }
