@@ -130,7 +130,7 @@ namespace AutoloaderServices
                 "returnCodeVendor", "Success", "vendorBackendNames", Lines("pkvendors.txt") } },
             { "GetServerConfigurators", a => new object[] { "Success", "data", Lines("configurators.txt").SelectMany(l => l.Split('|')).ToArray() } },
             { "GetCurrentConfiguratorPKInformation", a => {
-                string[] aFields = Lines("configurators.txt").Select(l => l.Split('|')).FirstOrDefault(f => new Guid(f[0]) == new Guid(a["ConfiguratorID"]));
+                string[] aFields = Configurator(a["ConfiguratorID"]);
                 return aFields == null ? new object[] { "DataNotFoundInDatabase" } : new object[] { "Success", "configuratorVersion", aFields[3],
                     "workingPath", aFields[4], "pkVersion", aFields[5], "UserHasAccessToAllBrands", true, "UserBrands", "" }; } },
             { "IsUserInternal", a => new object[] { "Success", "InternalUser", Lines("users.txt").Select(l => l.Split(' '))
@@ -205,6 +205,12 @@ namespace AutoloaderServices
         private static string[] Lines(string sFile)
         {
             return ServerData(sFile, "").Split(new[] { '\n', '\r' }, StringSplitOptions.RemoveEmptyEntries);
+        }
+
+        /// <summary>The fields of configurators.txt's line for the configurator of this id, null when it has none.</summary>
+        private static string[] Configurator(string sConfiguratorID)
+        {
+            return Lines("configurators.txt").Select(l => l.Split('|')).FirstOrDefault(f => new Guid(f[0]) == new Guid(sConfiguratorID));
         }
 
         /// <summary>

@@ -75,16 +75,15 @@ namespace AutoloaderServices
                 return new object[] { oVersions.Count == 0 ? "" : XmlPropertySerialization.GetSerialization(oVersions) }; });
             // The PK versions the server offers for a configurator: those of pkversions.xml (an ArrayOfPKVersionInfo).
             Handlers.Add("GetServerPKInfo", a => new object[] { "Success", "sXML", Compressed(new XElement("ArrayOfPKVersionInfo",
-                XElement.Parse(ServerData("pkversions.xml", "<ArrayOfPKVersionInfo />")).Elements()
-                    .Where(v => new Guid((string)v.Element("ConfiguratorID")) == new Guid(a["ConfiguratorID"]))).ToString()) });
+                PKVersions().Where(v => new Guid((string)v.Element("ConfiguratorID")) == new Guid(a["ConfiguratorID"]))).ToString()) });
             // The PK versions' brands and which of them are transformation releases: those of synchronizedpkbrandversions.xml.
             Handlers.Add("GetCurrentTransformationPKInformation", a => new object[] { "Success", "SerializedSynchronizedPKBrandVersionInfoList",
                 ServerData("synchronizedpkbrandversions.xml", "<SynchronizedPKBrandVersionInfoList />") });
             // A PK version of a configurator as the client records it: pkversions.xml's entry, with the configurator's version and
             // working path of configurators.txt; the server keeps no DLL list or dependencies of its own.
             Handlers.Add("GetVersionID2", a => {
-                XElement oVersion = XElement.Parse(ServerData("pkversions.xml", "<ArrayOfPKVersionInfo />")).Elements().FirstOrDefault(v => (string)v.Element("Version") == a["pkVersion"]);
-                string[] aConfigurator = Lines("configurators.txt").Select(l => l.Split('|')).FirstOrDefault(f => new Guid(f[0]) == new Guid(a["configuratorID"]));
+                XElement oVersion = PKVersions().FirstOrDefault(v => (string)v.Element("Version") == a["pkVersion"]);
+                string[] aConfigurator = Configurator(a["configuratorID"]);
                 if (oVersion == null || aConfigurator == null)
                     return new object[] { "DataNotFoundInDatabase" };
                 return new object[] { "Success", "VersionXML", new XElement("Version", new XElement("ConfiguratorID", aConfigurator[0]), oVersion.Element("VersionID"),
@@ -102,7 +101,7 @@ namespace AutoloaderServices
                 int[] aAsked = s_oCall.Elements(Tns + "PKVersions").Elements().Select(v => int.Parse(v.Value)).ToArray();
                 XElement[] aBrands = aAsked.Select(v => Path.Combine(s_sFolder, "pk" + v, "brandversions.xml")).Where(File.Exists)
                     .SelectMany(f => XElement.Load(f).Elements("BrandVersion")).Where(b => !aAsked.Contains((int)b.Element("BrandPKVersion"))).ToArray();
-                XElement[] aVersions = XElement.Parse(ServerData("pkversions.xml", "<ArrayOfPKVersionInfo />")).Elements().ToArray();
+                XElement[] aVersions = PKVersions().ToArray();
                 return new object[] { "Success", "VersionIDList", new XElement("PKBrandDependenciesList", aBrands.GroupBy(b => (int)b.Element("BrandPKVersion")).Select(g =>
                     new XElement("PKBrandDependencies", new XElement("PKVersion", g.Key), new XElement("PKVersionID", aVersions.Where(v => (int)v.Element("Version") == g.Key)
                         .Select(v => (string)v.Element("VersionID")).FirstOrDefault() ?? Guid.Empty.ToString()),
@@ -193,10 +192,9 @@ namespace AutoloaderServices
                 oParams.SetElementValue("linesnotordered", (LineFiles(gQuote).Any(f => !LineDeleted(f)) && QuoteField(gQuote, "status") != Ordered.ToString()).ToString());
                 return new object[] { "Success", "paramsObjectSerialized", oParams.ToString() }; });
             Handlers.Add("GetCompressedQuotePackage", a => {
-                byte[] aPackage;
-                if (!s_oPackages.TryGetValue(new Guid(a["key"]), out aPackage))
+                byte[] aPackage = TakePackage(a["key"]);
+                if (aPackage == null)
                     return new object[] { "DataNotFoundInDatabase", "quotePackage", "" };
-                s_oPackages.Remove(new Guid(a["key"]));
                 return new object[] { "Success", "quotePackage", Convert.ToBase64String(aPackage) }; });
             // The number of a quote's child quotes (quotes/QUOTEID/children.txt) and what the upload thread logs of its runs (uploads.log).
             Handlers.Add("UpdateChildQuoteFlag", a => {
@@ -246,6 +244,12 @@ namespace AutoloaderServices
             string sFolder = Path.Combine(s_sFolder, "quotes", gQuote.ToString());
             Directory.CreateDirectory(Path.Combine(sFolder, "lines"));
             return sFolder;
+        }
+
+        /// <summary>The PK versions the server offers: those of pkversions.xml (an ArrayOfPKVersionInfo).</summary>
+        private static IEnumerable<XElement> PKVersions()
+        {
+            return XElement.Parse(ServerData("pkversions.xml", "<ArrayOfPKVersionInfo />")).Elements();
         }
 
         /// <summary>The quotes the server holds, as quotes/*/quote.xml keeps them.</summary>
@@ -323,6 +327,15 @@ namespace AutoloaderServices
             Guid gKey = Guid.NewGuid();
             s_oPackages[gKey] = aData;
             return gKey;
+        }
+
+        /// <summary>The package of this key, null when there is none; a package goes once.</summary>
+        private static byte[] TakePackage(string sKey)
+        {
+            byte[] aPackage;
+            if (s_oPackages.TryGetValue(new Guid(sKey), out aPackage))
+                s_oPackages.Remove(new Guid(sKey));
+            return aPackage;
         }
 
         /// <summary>The data the chunks of these keys (run together, KeyWidth digits a key) hold, in order; they are used up.</summary>

@@ -54,12 +54,8 @@ namespace AutoloaderServices
             // A client's record as client management's Edit shows it: the client of that id in a file of clients/, its serialization zipped.
             Handlers.Add("GetClientInfo", a => new object[] { Convert.ToBase64String(ZipText(ClientRecord(new Guid(a["clientID"])))) });
             Handlers.Add("GetCompressedData", a => {
-                // A package goes once, as a download's does.
-                byte[] aPackage;
-                if (!s_oPackages.TryGetValue(new Guid(a["dataID"]), out aPackage))
-                    return new object[] { "" };
-                s_oPackages.Remove(new Guid(a["dataID"]));
-                return new object[] { Convert.ToBase64String(aPackage) }; });
+                byte[] aPackage = TakePackage(a["dataID"]);
+                return new object[] { aPackage == null ? "" : Convert.ToBase64String(aPackage) }; });
             Handlers.Add("GetUserCacheOptions", a => new object[] { "Success", "cacheOptions", "" });
             Handlers.Add("GetUserGroups", a => new object[] { "Success", "gl", Records("Groups.xml")
                 .Where(g => (string)g.Element("GroupID") == UserField(UserName(new Guid(a["UserID"])), "GroupID")) });
