@@ -3,12 +3,9 @@ using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using Xunit;
-using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationPrefs;
 using ZALDETIA.CommonLibrary;
-using ZALDETIA.CommonLibrary.Security;
-using ZALDETIA.User;
 
 namespace Suite.Tests
 {
@@ -22,12 +19,7 @@ namespace Suite.Tests
         {
             string dir = Path.Combine(Path.GetTempPath(), "opt-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(dir);
-            new Encryption().Encrypt("<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:1/\"/></CONFIGURATION>", Path.Combine(dir, "Paradigm.config.enc"));
-            File.WriteAllText(Path.Combine(dir, "paradigmIP.config"), "<CONFIGURATION/>");
-            Guid userID = Guid.NewGuid();
-            var app = new clsApplicationObject(new ApplicationObjectCreationParams { AppPath = dir, AppConfig = new clsApplicationConfiguration(dir), User = new clsUser { UserID = userID } });
-            app.LocalDataAccess.UserID = userID;
-            app.DataAccess = app.LocalDataAccess;
+            clsApplicationObject app = ProjectTreeAndQuoteTests.CreateApp(dir, Guid.NewGuid());
             app.User.ApplicationPreferences.OpenQuoteLimit = 1;
             app.LocalDataAccess.UpdateInstalledLanguages(new[] { new FENMEROCultureInfo(1036) }.ToList());
             var form = new WeltaRia.ClientApplication.Form1(dir, app, new WeltaRia.ProgrammingPoints.ProgrammingPoints(), System.Drawing.SystemIcons.Application,

@@ -18,7 +18,7 @@ namespace Suite.Tests
     // database the application object makes in a new folder.
     public class ProjectTreeAndQuoteTests
     {
-        private static clsApplicationObject CreateApp(string dir, Guid userID, string settings = "")
+        internal static clsApplicationObject CreateApp(string dir, Guid userID, string settings = "")
         {
             new Encryption().Encrypt("<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:1/\"/>" + settings + "</CONFIGURATION>", Path.Combine(dir, "Paradigm.config.enc"));
             File.WriteAllText(Path.Combine(dir, "paradigmIP.config"), "<CONFIGURATION/>");

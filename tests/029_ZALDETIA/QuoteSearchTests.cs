@@ -7,15 +7,12 @@ using System.Windows.Forms;
 using System.Xml;
 using DorroTo.PropControl;
 using Xunit;
-using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationPrefs;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.AdvancedSearch;
 using ZALDETIA.CommonLibrary.Quotation;
-using ZALDETIA.CommonLibrary.Security;
 using ZALDETIA.GeneralUI;
-using ZALDETIA.User;
 
 namespace Suite.Tests
 {
@@ -38,12 +35,8 @@ namespace Suite.Tests
         {
             string dir = Path.Combine(Path.GetTempPath(), "qs-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(dir);
-            new Encryption().Encrypt("<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:1/\"/></CONFIGURATION>", Path.Combine(dir, "Paradigm.config.enc"));
-            File.WriteAllText(Path.Combine(dir, "paradigmIP.config"), "<CONFIGURATION/>");
             Guid userID = Guid.NewGuid(), clientID = Guid.NewGuid();
-            var app = new clsApplicationObject(new ApplicationObjectCreationParams { AppPath = dir, AppConfig = new clsApplicationConfiguration(dir), User = new clsUser { UserID = userID } });
-            app.LocalDataAccess.UserID = userID;
-            app.DataAccess = app.LocalDataAccess;
+            clsApplicationObject app = ProjectTreeAndQuoteTests.CreateApp(dir, userID);
             app.LocalDataAccess.InsertUsersToClientsRecord(userID, clientID);
             // What the login's synchronisation leaves (the user's last server login, the server's time stamp), without
             // which the application is disabled and searches nothing.

@@ -82,11 +82,7 @@ namespace Suite.Tests
             Directory.CreateDirectory(dir);
             try
             {
-                new Encryption().Encrypt("<CONFIGURATION><config RemoteServer1=\"http://127.0.0.1:1/\"/><config InvoiceXMLAssembly=\"BaseInvoiceCreator\"/><config InvoiceXMLClass=\"WeltaRia.BaseInvoiceCreator\"/></CONFIGURATION>",
-                    Path.Combine(dir, "Paradigm.config.enc"));
-                File.WriteAllText(Path.Combine(dir, "paradigmIP.config"), "<CONFIGURATION/>");
-                var app = new clsApplicationObject(new ApplicationObjectCreationParams { AppPath = dir, AppConfig = new clsApplicationConfiguration(dir), User = new clsUser { UserID = Guid.NewGuid() } });
-                app.DataAccess = app.LocalDataAccess;
+                clsApplicationObject app = ProjectTreeAndQuoteTests.CreateApp(dir, Guid.NewGuid(), "<config InvoiceXMLAssembly=\"BaseInvoiceCreator\"/><config InvoiceXMLClass=\"WeltaRia.BaseInvoiceCreator\"/>");
                 var quote = new clsQuotation { QuotationID = Guid.NewGuid(), UserQuoteNumber = "Q-2040" };
                 var line = new clsLineItemMaster { LineItemMasterName = "Casement window 36x48", Quantity = 2 };
                 line.AddLineItem(new clsLineItem { Description = "Casement window 36x48", Quantity = 2 });
