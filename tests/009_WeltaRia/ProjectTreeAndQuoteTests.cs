@@ -138,20 +138,14 @@ namespace Suite.Tests
         [Fact]
         public void MainWindow_OnceActivated_FindsTheServerAndGoesOnline()
         {
-            string bin = Path.GetFullPath(Path.Combine(Path.GetDirectoryName(typeof(ProjectTreeAndQuoteTests).Assembly.Location), "..", "..", "bin"));
             string dir = Path.Combine(Path.GetTempPath(), "pct-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(dir);
-            var port = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
-            port.Start();
-            string address = "http://127.0.0.1:" + ((System.Net.IPEndPoint)port.LocalEndpoint).Port + "/";
-            port.Stop();
-            var server = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("mono", "\"" + Path.Combine(bin, "AutoloaderServices.exe") + "\" " + address + " \"" + dir + "\"")
-                { UseShellExecute = false, RedirectStandardOutput = true });
+            var server = new DealerServer();
+            server.Start();
             var manager = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo("openbox") { UseShellExecute = false });
             try
             {
-                server.StandardOutput.ReadLine();
-                clsApplicationObject app = CreateAppWithClient(dir, Guid.NewGuid(), "<config RemoteServer1=\"" + address + "\"/><config SecureService=\"SecureServices.asmx\"/>" +
+                clsApplicationObject app = CreateAppWithClient(dir, Guid.NewGuid(), "<config RemoteServer1=\"" + server.Address + "\"/><config SecureService=\"SecureServices.asmx\"/>" +
                     "<config PreloadQuoteControls=\"false\"/>");
                 using (var form = new WeltaRia.ClientApplication.Form1(dir, app, new WeltaRia.ProgrammingPoints.ProgrammingPoints(), System.Drawing.SystemIcons.Application,
                     LoginState.LoginPass, false, DateTime.Now, TimeSpan.Zero))
@@ -167,7 +161,7 @@ namespace Suite.Tests
             finally
             {
                 manager.Kill();
-                server.Kill();
+                server.Dispose();
             }
         }
 
