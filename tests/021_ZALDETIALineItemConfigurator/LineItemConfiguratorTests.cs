@@ -1,5 +1,4 @@
 using System;
-using System.Diagnostics;
 using System.Threading;
 using WeltaRia;
 using ZALDETIA.CallOldParadigm;
@@ -29,16 +28,6 @@ namespace Suite.Tests
             }
         }
 
-        private static string Run(string program, string arguments)
-        {
-            using (var run = Process.Start(new ProcessStartInfo(program, arguments) { UseShellExecute = false, RedirectStandardOutput = true }))
-            {
-                string output = run.StandardOutput.ReadToEnd();
-                run.WaitForExit();
-                return output.Trim();
-            }
-        }
-
         // The quote adds a custom line: the configurator call opens the line item window in the configurator's own domain
         // (its form looks its product codes up in its assembly's folder, whose path has no backslash under Mono), and the
         // user cancels it, as the display's user clicks its Cancel button.
@@ -50,10 +39,14 @@ namespace Suite.Tests
                 bool opened = false, returned = false;
                 var user = new Thread(() =>
                 {
-                    while (!returned && !(opened = Run("xdotool", "search --name \"^Custom line item$\"") != string.Empty))
-                        Thread.Sleep(500);
+                    while (!returned && !opened)
+                    {
+                        LoginToMainWindowTests.Run("xdotool", "search --name \"^Custom line item$\"", out string window);
+                        if (!(opened = window != string.Empty))
+                            Thread.Sleep(500);
+                    }
                     if (opened)
-                        Run("xdotool", "mousemove --window " + Run("xdotool", "search --name \"^Cancel$\"").Split('\n')[0] + " 5 8 click 1");
+                        LoginToMainWindowTests.Click("Cancel");
                 });
                 user.Start();
                 var add = new CallConfiguratorNewParams { LineItemMaster = settings.Line(string.Empty) };

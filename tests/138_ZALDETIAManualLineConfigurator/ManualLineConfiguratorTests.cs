@@ -107,13 +107,9 @@ namespace Suite.Tests
 
         private static string Xdotool(string arguments)
         {
-            using (var run = Process.Start(new ProcessStartInfo("timeout", "120 xdotool " + arguments) { UseShellExecute = false, RedirectStandardOutput = true }))
-            {
-                string output = run.StandardOutput.ReadToEnd();
-                run.WaitForExit();
-                Thread.Sleep(500);
-                return output;
-            }
+            LoginToMainWindowTests.Run("timeout", "120 xdotool " + arguments, out string output);
+            Thread.Sleep(500);
+            return output;
         }
     }
 }

@@ -55,7 +55,7 @@ namespace Suite.Tests
             return strings.GetString("UnableToLogInVerifyThatTheUsernameAndPasswordAreCorrectAndTryToLogInAgainIfThisProblemPersistsContactYourSystemAdministrator");
         }
 
-        private static void Run(string program, string arguments, out string output)
+        internal static void Run(string program, string arguments, out string output)
         {
             using (var run = Process.Start(new ProcessStartInfo(program, arguments) { UseShellExecute = false, RedirectStandardOutput = true }))
             {
@@ -65,7 +65,7 @@ namespace Suite.Tests
         }
 
         /// <summary>Clicks the window of the display whose name is the text.</summary>
-        private static void Click(string text)
+        internal static void Click(string text)
         {
             Run("xdotool", "search --name \"^" + text + "$\"", out string windows);
             Run("xdotool", "mousemove --window " + windows.Split('\n')[0] + " 5 8 click 1", out _);
