@@ -72,6 +72,21 @@ namespace Suite.Tests
       }
     }
 
+    // The settings of an installation in the server stand-in's folder, which point the user management service at it.
+    private static clsApplicationConfiguration Configuration(DealerServer server)
+    {
+      new ZALDETIA.CommonLibrary.Security.Encryption().Encrypt("<CONFIGURATION/>", Path.Combine(server.Folder, "Paradigm.config.enc"));
+      File.WriteAllText(Path.Combine(server.Folder, "paradigmIP.config"), "<CONFIGURATION><config RemoteServer1=\"" + server.Address +
+        "\" UserManagement=\"UserManagementServices.asmx\" SecureService=\"SecureServices.asmx\"/></CONFIGURATION>");
+      return new clsApplicationConfiguration(server.Folder);
+    }
+
+    // The stand-in's user ids are made from the names, as its login gives them.
+    private static Guid Id(string name)
+    {
+      return new Guid(System.Security.Cryptography.MD5.Create().ComputeHash(Encoding.UTF8.GetBytes(name)));
+    }
+
     // The user's record as the client's windows read it (ClassLibrary.GetUserInfo, e.g. Tools > Change password) from the
     // server's stand-in: the fields of the user's file on the server; a user the server holds no file for is not found.
     [Fact]
@@ -84,19 +99,14 @@ namespace Suite.Tests
         File.WriteAllText(Path.Combine(folder, "users.txt"), "jdoe s3cret\nann s3cret\n");
         File.WriteAllText(Path.Combine(folder, "users", "jdoe.xml"), "<User><CompanyName>Smith Windows</CompanyName><CustomField1>Y</CustomField1></User>");
         server.Start();
-        new ZALDETIA.CommonLibrary.Security.Encryption().Encrypt("<CONFIGURATION/>", Path.Combine(server.Folder, "Paradigm.config.enc"));
-        File.WriteAllText(Path.Combine(server.Folder, "paradigmIP.config"), "<CONFIGURATION><config RemoteServer1=\"" + server.Address +
-          "\" UserManagement=\"UserManagementServices.asmx\" SecureService=\"SecureServices.asmx\"/></CONFIGURATION>");
-        var config = new clsApplicationConfiguration(server.Folder);
-        // The stand-in's user ids are made from the names, as its login gives them.
-        Func<string, Guid> id = name => new Guid(System.Security.Cryptography.MD5.Create().ComputeHash(Encoding.UTF8.GetBytes(name)));
+        var config = Configuration(server);
 
-        WeltaRia.WebCommon.UserDataMgt info = ClassLibrary.GetUserInfo(config, new ZALDETIA.User.clsUser { UserID = id("jdoe"), UserName = "jdoe" });
-        Assert.Equal(id("jdoe"), info.UserID);
+        WeltaRia.WebCommon.UserDataMgt info = ClassLibrary.GetUserInfo(config, new ZALDETIA.User.clsUser { UserID = Id("jdoe"), UserName = "jdoe" });
+        Assert.Equal(Id("jdoe"), info.UserID);
         Assert.Equal("jdoe", info.UserName);
         Assert.Equal("Smith Windows", info.CompanyName);
         Assert.Equal("Y", info.CustomField1);
-        Assert.Null(ClassLibrary.GetUserInfo(config, new ZALDETIA.User.clsUser { UserID = id("ann"), UserName = "ann" }));
+        Assert.Null(ClassLibrary.GetUserInfo(config, new ZALDETIA.User.clsUser { UserID = Id("ann"), UserName = "ann" }));
       }
     }
 
@@ -117,13 +127,9 @@ namespace Suite.Tests
         File.WriteAllText(Path.Combine(folder, "clients", "jdoe.xml"), "<Clients><Client><clientid>" + clientID +
           "</clientid><clientname>Smith Windows</clientname><integrationid>C-100</integrationid></Client></Clients>");
         server.Start();
-        new ZALDETIA.CommonLibrary.Security.Encryption().Encrypt("<CONFIGURATION/>", Path.Combine(server.Folder, "Paradigm.config.enc"));
-        File.WriteAllText(Path.Combine(server.Folder, "paradigmIP.config"), "<CONFIGURATION><config RemoteServer1=\"" + server.Address +
-          "\" UserManagement=\"UserManagementServices.asmx\" SecureService=\"SecureServices.asmx\"/></CONFIGURATION>");
-        var config = new clsApplicationConfiguration(server.Folder);
-        Func<string, Guid> id = name => new Guid(System.Security.Cryptography.MD5.Create().ComputeHash(Encoding.UTF8.GetBytes(name)));
-        var jdoe = new ZALDETIA.User.clsUser { UserID = id("jdoe"), UserName = "jdoe" };
-        var ann = new ZALDETIA.User.clsUser { UserID = id("ann"), UserName = "ann" };
+        var config = Configuration(server);
+        var jdoe = new ZALDETIA.User.clsUser { UserID = Id("jdoe"), UserName = "jdoe" };
+        var ann = new ZALDETIA.User.clsUser { UserID = Id("ann"), UserName = "ann" };
 
         Assert.True(ClassLibrary.CreateDataAccess(config, jdoe).IsUserClientManager(ClassLibrary.GetUserInfo(config, jdoe)));
         WeltaRia.WebCommon.ClientData client = Assert.Single(ClassLibrary.CreateDataAccess(config, jdoe).GetClientCorrespondingTo(jdoe.UserID, false));
@@ -148,12 +154,9 @@ namespace Suite.Tests
         File.WriteAllText(Path.Combine(folder, "clients", "jdoe.xml"), "<Clients><Client><clientid>" + clientID + "</clientid><clientname>Smith Windows</clientname>" +
           "<billaddress1>1 Main St</billaddress1><billphone>555-0100</billphone><needsattention>1</needsattention><minmarkuppct>0.1</minmarkuppct></Client></Clients>");
         server.Start();
-        new ZALDETIA.CommonLibrary.Security.Encryption().Encrypt("<CONFIGURATION/>", Path.Combine(server.Folder, "Paradigm.config.enc"));
-        File.WriteAllText(Path.Combine(server.Folder, "paradigmIP.config"), "<CONFIGURATION><config RemoteServer1=\"" + server.Address +
-          "\" UserManagement=\"UserManagementServices.asmx\" SecureService=\"SecureServices.asmx\"/></CONFIGURATION>");
         var jdoe = new ZALDETIA.User.clsUser { UserID = server.UserID, UserName = "jdoe" };
 
-        WeltaRia.WebCommon.ClientData client = Assert.Single(ClassLibrary.CreateDataAccess(new clsApplicationConfiguration(server.Folder), jdoe).GetClientInfo(clientID));
+        WeltaRia.WebCommon.ClientData client = Assert.Single(ClassLibrary.CreateDataAccess(Configuration(server), jdoe).GetClientInfo(clientID));
         Assert.Equal(clientID, client.ClientID);
         Assert.Equal("Smith Windows", client.ClientName);
         Assert.Equal("1 Main St", client.BillAddress1);
