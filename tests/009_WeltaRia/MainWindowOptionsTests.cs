@@ -12,8 +12,8 @@ namespace Suite.Tests
     public class MainWindowOptionsTests
     {
         // Tools > Options in the main window, made as CenterpointMain's RunMainForm makes it for a dealer on a new local
-        // database (its handler named WPF's line item container, so under Mono it could not run at all): the window opens
-        // with the user's settings and installed languages, and what the user changes is stored when Save closes it.
+        // database: the window opens with the user's settings and installed languages, and what the user changes is stored
+        // when Save closes it.
         [Fact]
         public void Options_OpenWithTheUsersSettings_AndSaveStoresTheChange()
         {

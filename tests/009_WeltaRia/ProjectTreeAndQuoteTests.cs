@@ -111,8 +111,8 @@ namespace Suite.Tests
         }
 
         // File > Exit: the main window, made as CenterpointMain's RunMainForm makes it for a dealer, closes and is disposed
-        // without an exception (its Dispose names WPF's RenderCapability, so under Mono it could not run at all), and the
-        // project made in it (File > New > New project) is in the preferences it stored on closing.
+        // without an exception (its Dispose names WPF's RenderCapability, which the PresentationCore stand-in serves under
+        // Mono), and the project made in it (File > New > New project) is in the preferences it stored on closing.
         [Fact]
         public void MainWindow_ExitClosesIt_AndStoresTheProjectsMadeInIt()
         {

@@ -13,7 +13,7 @@ namespace Suite.Tests
         }
 
         // The taxable amount of a quote: its taxable lines' customer prices, an optional item's price per unit of its
-        // line, less the payment discount; a config quote counts the two-step prices, and a must-tax code every line.
+        // line, less the payment discount; a one-step quote counts the two-step prices, and a must-tax code every line.
         [Fact]
         public void TheTaxableAmountCountsTaxableLinesAndOptionalItemsLessTheDiscount()
         {
