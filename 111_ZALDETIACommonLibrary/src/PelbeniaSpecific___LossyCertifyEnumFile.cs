@@ -1594,9 +1594,7 @@ namespace ZALDETIA.CommonLibrary
 		Custom,
 		Territory,
 		// Named by 233 (PreferencesDisplay).
-		ParentQuote, ChildQuote, Product, QuotePricing, DefaultPricing,
-		// Named by 009 (Form1).
-		User_Preferences = User
+		ParentQuote, ChildQuote, Product, QuotePricing, DefaultPricing
 	}
 
 	public enum PriceModOverrideType

@@ -12,6 +12,9 @@
 // the attribute sign-off disclaimer; sync/QuotePrintHeaders.xml, sync/MessageOfTheDay.xml: their file times are when
 // those last changed; sync/CATEGORY.xml: the login synchronisation categories that hold data (the calls of those categories
 // are not served yet). machines.txt: the machine ids the server gave out ("id hash name" a line), written here.
+// configurators/ID/: a configurator's preferences.xml, globalchanges.xml and globalchangesseries.xml (the XML its
+// configurator reads), each changed when its file last was; userpreferences/SESSION.xml: the user preferences a client
+// saved in that session, written here.
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -59,10 +62,26 @@ namespace AutoloaderServices
             Handlers.Add("GetUserCacheOptions", a => new object[] { "Success", "cacheOptions", "" });
             Handlers.Add("GetUserGroups", a => new object[] { "Success", "gl", Records("Groups.xml")
                 .Where(g => (string)g.Element("GroupID") == UserField(UserName(new Guid(a["UserID"])), "GroupID")) });
-            // The configurators' preferences and global changes: the server keeps none.
-            Handlers.Add("GetPreferencesGlobalChanges2", a => new object[] { "Success", "Configurators", new string[0], "PreferencesXML", new string[0],
-                "GlobalChangesXML", new string[0], "GlobalSeriesChangesXML", new string[0], "PreferencesLastUpdated", new string[0],
-                "GlobalChangesLastUpdated", new string[0], "GlobalSeriesChangesLastUpdated", new string[0] });
+            // The configurators' preferences and global changes: for each folder configurators/ID/, its preferences.xml,
+            // globalchanges.xml and globalchangesseries.xml (compressed, none without the file), each changed when its file last was.
+            Handlers.Add("GetPreferencesGlobalChanges2", a => {
+                string sRoot = Path.Combine(s_sFolder, "configurators");
+                string[] aIDs = Directory.Exists(sRoot) ? Directory.GetDirectories(sRoot).Select(Path.GetFileName).ToArray() : new string[0];
+                Func<string, string[]> fnData = f => aIDs.Select(i => ServerData(Path.Combine("configurators", i, f), "")).Select(t => t == "" ? "" : Compressed(t)).ToArray();
+                Func<string, IEnumerable<XElement>> fnTimes = f => aIDs.Select(i => new XElement("dateTime", Text(FileTime(Path.Combine("configurators", i, f)))));
+                return new object[] { "Success", "Configurators", aIDs.Select(i => new XElement("guid", new Guid(i))), "PreferencesXML", fnData("preferences.xml"),
+                    "GlobalChangesXML", fnData("globalchanges.xml"), "GlobalSeriesChangesXML", fnData("globalchangesseries.xml"),
+                    "PreferencesLastUpdated", fnTimes("preferences.xml"), "GlobalChangesLastUpdated", fnTimes("globalchanges.xml"),
+                    "GlobalSeriesChangesLastUpdated", fnTimes("globalchangesseries.xml") }; });
+            // The user preferences a client saves (its window's configurator preferences; the server's pricing preferences and
+            // discount codes are of later service versions): kept as userpreferences/SESSION.xml, under the session that sends
+            // them, by which the server knows the user; a call of no session this server gave is refused.
+            Handlers.Add("SavePreferences", a => {
+                if (s_sCallSession == null || !s_oSessions.Contains(s_sCallSession))
+                    return new object[] { "UserIsNotLoggedIn" };
+                Directory.CreateDirectory(Path.Combine(s_sFolder, "userpreferences"));
+                File.WriteAllText(Path.Combine(s_sFolder, "userpreferences", s_sCallSession + ".xml"), Inflated(a["data"]));
+                return new object[] { "Success" }; });
             // The languages the server offers (Tools > Options, compressed): none without the file.
             Handlers.Add("GetAllLocalizations", a => new object[] { "Success", "serializedData", Compressed(ServerData("sync/Localizations.xml", "<FENMEROCultureList />")) });
             // Which reports each client may print, and which reports have client associations (compressed).

@@ -51,7 +51,7 @@ namespace WeltaRia.ClientApplication {
 					ZALDETIA.QuotePreferences.QuotePrefs quotePreferences = new ZALDETIA.QuotePreferences.QuotePrefs(
 						AppObject.LocalDataAccess,
 						configStruct,
-						PreferenceTypes.User_Preferences,
+						PreferenceTypes.DefaultPricing,
 						null, //no quote because thhis is user level prefs
 						AppObject.User,
 						AppObject.AppConfig.DiscountCodesVisible,

@@ -10,5 +10,8 @@ namespace ZALDETIA.CommonLibrary
         public bool Visible { get; set; }
         // The questions this answer filters (by name).
         public clsPrefAnswerFilter AnswerFilter { get; } = new clsPrefAnswerFilter();
+
+        // Its name, as the preferences window shows it and stores a preference under it.
+        public override string ToString() => Name;
     }
 }

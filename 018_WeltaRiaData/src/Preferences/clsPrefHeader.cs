@@ -13,5 +13,8 @@ namespace ZALDETIA.CommonLibrary
         public List<clsPrefQuestion> Questions { get; } = new List<clsPrefQuestion>();
 
         public void AddQuestion(clsPrefQuestion question) => Questions.Add(question);
+
+        // Its name, as the preferences window shows it.
+        public override string ToString() => Name;
     }
 }

@@ -20,5 +20,8 @@ namespace ZALDETIA.CommonLibrary
         public bool IsNomenclatureBrandQuestion { get; set; }
 
         public void AddAnswer(clsPrefAnswer answer) => Answers.Add(answer);
+
+        // Its name, as the preferences window shows it and stores a preference under it.
+        public override string ToString() => Name;
     }
 }
