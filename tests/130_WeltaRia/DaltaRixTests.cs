@@ -33,5 +33,23 @@ namespace Suite.Tests
             lda.Dispose();
             Directory.Delete(folder, true);
         }
+
+        // A message the server sends the user, as the message thread processes it each round: once processed it leaves the
+        // queue, so the next round doesn't process it again.
+        [Fact]
+        public void ProcessedUserMessage_LeavesTheQueue()
+        {
+            clsDataAccess lda = LocalDataAccessTests.CreateLocalDataAccess(out string folder);
+            var queue = new WeltaRia.DaltaRix.LocalDataAccess(lda);
+            Assert.True(queue.SaveMessages(new List<Message> { new Message { MessageID = Guid.NewGuid(), UserID = lda.UserID, MessageDate = DateTime.Now,
+                MessageName = "usermessage", MessageText = "<ZALDETIAMessage type=\"usermessage\" />", BackGroundProcessing = true } }));
+            var processor = new WeltaRia.DaltaRix.Messages(lda, queue, null, new List<ZALDETIA.CommonLibrary.Quotation.clsQuotation>(), lda.UserID, false, null, lda, lda, null, null);
+            bool refresh = false;
+
+            Assert.True(processor.ProcessMessage(queue.GetNextMessage(), ref refresh));
+            Assert.Null(queue.GetNextMessage());
+            lda.Dispose();
+            Directory.Delete(folder, true);
+        }
     }
 }

@@ -200,9 +200,8 @@ namespace WeltaRia.DaltaRix
                         bRet = true;
                         break;
                     case "usermessage":
-                        // This passes MachineID, not MessageID, to DeleteMessage; the result is
-                        // ignored and the case always reports success.
-                        oMDA.DeleteMessage(m.MachineID);
+                        // The result of DeleteMessage is ignored and the case always reports success.
+                        oMDA.DeleteMessage(m.MessageID);
                         bRet = true;
                         break;
                     case "leadtimeack":
