@@ -231,6 +231,7 @@ namespace ZALDETIA.ApplicationPrefs
             w.WriteElementString("ShowCreateContactInWorkflow", ShowCreateContactInWorkflow.ToString());
             w.WriteElementString("FractionTolerancePref", ((int)FractionTolerancePref).ToString(System.Globalization.CultureInfo.InvariantCulture));
             w.WriteElementString("InterfaceCulture", InterfaceCulture.LCID.ToString(System.Globalization.CultureInfo.InvariantCulture));
+            w.WriteElementString("UserType", ((int)UserType).ToString(System.Globalization.CultureInfo.InvariantCulture));
             System.Drawing.Rectangle r = FormQuoteSearchCoordinates;
             w.WriteElementString("FormQuoteSearchCoordinates", string.Join(",", r.X, r.Y, r.Width, r.Height));
             w.WriteElementString("FormQuoteSearchWindowState", FormQuoteSearchWindowState.ToString());
@@ -339,6 +340,7 @@ namespace ZALDETIA.ApplicationPrefs
                     case "ShowCreateContactInWorkflow": ShowCreateContactInWorkflow = bool.Parse(n.InnerText); break;
                     case "FractionTolerancePref": FractionTolerancePref = (MeasurementTypesFractionTolerance)int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
                     case "InterfaceCulture": InterfaceCulture = new System.Globalization.CultureInfo(int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture)); break;
+                    case "UserType": UserType = (ManufacturerMeasurementTypes)int.Parse(n.InnerText, System.Globalization.CultureInfo.InvariantCulture); break;
                     case "FormQuoteSearchCoordinates":
                         string[] parts = n.InnerText.Split(',');
                         if (parts.Length == 4)
