@@ -20,6 +20,7 @@ CREATE TABLE QuotesToQuotes (
     ParentQuoteID GUID NOT NULL, ChildQuoteID GUID NOT NULL, Comment TEXT, ParentQuoteNumber TEXT, ChildQuoteNumber TEXT,
     ChildType INT, PRIMARY KEY (ParentQuoteID, ChildQuoteID)
 );
+CREATE TABLE QuotePreferences (QuoteID GUID NOT NULL, Name TEXT, QuestionAnswerName TEXT, QuestionAnswerValue TEXT);
 CREATE TABLE UserRecentQuotes (
     QuotationID GUID NOT NULL, UserID GUID NOT NULL, LastUpdate DATETIME, OpenForManufacturer INT,
     PRIMARY KEY (QuotationID, UserID)

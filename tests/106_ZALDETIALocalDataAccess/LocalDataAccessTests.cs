@@ -43,6 +43,25 @@ namespace Suite.Tests
 
         // The server's time stamp is kept (encrypted) in the MachineID row that GetMID makes: it is read back to the
         // second, and the writes right after a read and after a save go through (no reader left holding the file).
+        // Remove from tree on a dealer's saved quote: its rows and its files under Save/ go.
+        [Fact]
+        public void DeleteQuote_RemovesTheSavedQuoteWhole()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "del" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            var app = ProjectTreeAndQuoteTests.CreateApp(dir, Guid.NewGuid());
+            clsQuotation quote = DealerServer.SaveNewQuote(app, "Porch doors", "Patio door");
+            string id = quote.QuotationID.ToString();
+            Assert.NotEmpty(Directory.GetFileSystemEntries(Path.Combine(dir, "Save"), id + "*"));
+
+            Assert.True(app.DataAccess.DeleteQuote(quote.QuotationID));
+            Assert.Empty(Directory.GetFileSystemEntries(Path.Combine(dir, "Save"), id + "*"));
+            Assert.Equal(Guid.Empty, app.LocalDataAccess.GetQuoteLimitedInfo(quote.QuotationID, false).QuoteID);
+            Assert.DoesNotContain(quote.QuotationID, app.LocalDataAccess.GetUserRecentQuoteIDs(app.User.UserID));
+            app.LocalDataAccess.Dispose();
+            Directory.Delete(dir, true);
+        }
+
         [Fact]
         public void ServerTimeStamp_IsReadBack_AndTheNextWriteSucceeds()
         {
