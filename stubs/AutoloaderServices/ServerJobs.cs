@@ -1,9 +1,9 @@
 // The stand-in's answers to the dealer's server jobs (QuoteService.asmx and the quote calls of SecureServices.asmx): save
 // a quote to the server and download it, order, certify, lead time and booking, the server's messages, the archive
-// restore, the quote search, a project's id and data, a quote's related quotes, the support files, the PK download
-// list and the PK downloads. The server keeps what it is sent and answers from it; it decides no business rule: an order,
-// certify, lead time or booking request is accepted, and the answer carries the status it moves the quote to and the
-// quote's own values.
+// restore, the quote search, a project's id, data, last change and lock, a quote's related quotes, the support files,
+// the PK download list and the PK downloads. The server keeps what it is sent and answers from it; it decides no business
+// rule: an order, certify, lead time or booking request is accepted, and the answer carries the status it moves the
+// quote to and the quote's own values.
 // In SERVERFOLDER, optional: pkversions.xml: the PK versions offered (an ArrayOfPKVersionInfo, one PKVersionInfo a
 // version: ConfiguratorID, Version, VersionID, ReleaseDate, PKType, ...); synchronizedpkbrandversions.xml: each PK version's
 // brands and whether it is a transformation release (a SynchronizedPKBrandVersionInfoList, one SynchronizedPKBrandVersionInfoEntry
@@ -16,7 +16,8 @@
 // line); quotes/QUOTEID/children.txt: its number of child quotes; messages/USERID/MESSAGEID.xml: the messages waiting for
 // a user (the answer to an order, certify, lead time or booking request, an archived quote to download), until the
 // client deletes them; support/UPLOADID: the support files a user sent (zipped, in base 64); uploads.log: what the
-// upload thread reports of its runs.
+// upload thread reports of its runs; projects/PROJECTID.lock: the id of the user who holds the lock of a project the server
+// holds (one its quotes name with an id), until the client unlocks it.
 // A list argument arrives with its items' texts run together (Program reads each argument as text), so the chunk keys
 // this server gives out are of one width, KeyWidth digits, and a list of ids is read 36 characters an id.
 using System;
@@ -26,6 +27,7 @@ using System.IO;
 using System.IO.Compression;
 using System.Linq;
 using System.Text;
+using System.Text.RegularExpressions;
 using System.Xml.Linq;
 using WeltaRia.WebCommon;
 
@@ -41,6 +43,8 @@ namespace AutoloaderServices
 
         // The quote statuses the answers move a quote to (the client's QuoteStatus numbers).
         private const int Certified = 2, Ordered = 4, Booked = 24;
+        // A project lock's states (the client's LockReason numbers).
+        private const int NotLocked = 0, LockedByCurrentUser = 1, LockedByAnotherUser = 2, LockNotFound = 4;
 
         private static void AddServerJobHandlers()
         {
@@ -133,11 +137,36 @@ namespace AutoloaderServices
                 int iProject = HeldQuotes().Where(q => SearchValue(q, "projectname") == a["projectName"])
                     .Select(q => (int?)q.Element("projectid") ?? -1).DefaultIfEmpty(-1).Max();
                 return new object[] { iProject < 0 ? "DataNotFoundInDatabase" : "Success", "projectID", iProject }; });
-            // A project's data: the project of a held quote with that project id (its projectinfo).
+            // A project's data: the project of the held quote that last changed it (its projectinfo).
             Handlers.Add("LoadProject", a => {
-                string sProject = HeldQuotes().Where(q => (string)q.Element("projectid") == a["projectID"])
-                    .Select(q => (string)q.Element("projectinfo")).FirstOrDefault(p => p != null);
-                return new object[] { sProject == null ? "DataNotFoundInDatabase" : "Success", "psXMLSerialization", sProject ?? "" }; });
+                XElement oQuote = ProjectQuote(a["projectID"]);
+                return new object[] { oQuote == null ? "DataNotFoundInDatabase" : "Success", "psXMLSerialization", (string)oQuote?.Element("projectinfo") ?? "" }; });
+            // When a project last changed (the time of that quote, as the client takes it for its project's) and its hash code,
+            // that of its data without its id and time (as the client's ProjectData.GetHashCode takes it).
+            Handlers.Add("GetProjectLastServerUpdateAndHashcode", a => {
+                XElement oQuote = ProjectQuote(a["projectID"]);
+                if (oQuote == null)
+                    return new object[] { "DataNotFoundInDatabase", "lastServerUpdate", DateTime.MinValue, "hashCode", -1, "success", false };
+                return new object[] { "Success", "lastServerUpdate", DateTime.ParseExact(Value(oQuote, "lastserverupdate"), "yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture),
+                    "hashCode", Regex.Replace((string)oQuote.Element("projectinfo"), @"\s*<(ProjectID|LastServerUpdate)>[^<]*</\1>", "").GetHashCode(), "success", true }; });
+            // A project's lock (projects/PROJECTID.lock, its holder's user id), of a project the server holds: the user takes it
+            // when it is free, already the user's or stolen, and the answer is Unlocked (the user may edit) or LockedByAnotherUser,
+            // with the lock before the call (NotLocked, LockedByCurrentUser, LockedByAnotherUser, the client's LockReason).
+            Handlers.Add("GetProjectLock", a => {
+                if (ProjectQuote(a["projectID"]) == null)
+                    return new object[] { "DataNotFoundInDatabase", "reason", LockNotFound, "prevReason", LockNotFound };
+                string sLock = ProjectLockFile(a["projectID"]);
+                Guid gUser = new Guid(a["userID"]);
+                int iPrevious = !File.Exists(sLock) ? NotLocked : new Guid(File.ReadAllText(sLock)) == gUser ? LockedByCurrentUser : LockedByAnotherUser;
+                bool bTaken = iPrevious != LockedByAnotherUser || a["stealLock"] == "true";
+                if (bTaken)
+                    File.WriteAllText(sLock, gUser.ToString());
+                return new object[] { "Success", "reason", bTaken ? NotLocked : LockedByAnotherUser, "prevReason", iPrevious }; });
+            Handlers.Add("UnlockProject", a => {
+                string sLock = ProjectLockFile(a["projectID"]);
+                if (File.Exists(sLock))
+                    File.Delete(sLock);
+                return new object[] { "Success", "success", true }; });
             // The quotes related to a quote: the other quote of each parent or child relationship that names it in a quote held.
             Handlers.Add("GetAllRelatedQuoteIDs", a => {
                 Guid gQuote = new Guid(a["quoteID"]);
@@ -257,6 +286,22 @@ namespace AutoloaderServices
         {
             string sQuotes = Path.Combine(s_sFolder, "quotes");
             return (Directory.Exists(sQuotes) ? Directory.GetFiles(sQuotes, "quote.xml", SearchOption.AllDirectories) : new string[0]).Select(f => XElement.Load(f));
+        }
+
+        /// <summary>
+        /// The quote that last changed a project the server holds (a held quote with its data and id, not -1), null when none:
+        /// the project's data is its projectinfo, and the project changed when it did.
+        /// </summary>
+        private static XElement ProjectQuote(string sProjectID)
+        {
+            return HeldQuotes().Where(q => (string)q.Element("projectid") == sProjectID && int.Parse(sProjectID) >= 0 && q.Element("projectinfo") != null)
+                .OrderByDescending(q => Value(q, "lastserverupdate")).FirstOrDefault();
+        }
+
+        private static string ProjectLockFile(string sProjectID)
+        {
+            Directory.CreateDirectory(Path.Combine(s_sFolder, "projects"));
+            return Path.Combine(s_sFolder, "projects", int.Parse(sProjectID) + ".lock");
         }
 
         private static string QuoteFile(Guid gQuote)
