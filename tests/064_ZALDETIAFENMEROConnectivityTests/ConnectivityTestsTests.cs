@@ -1,4 +1,6 @@
 using System;
+using System.IO;
+using System.Xml.Linq;
 using Xunit;
 using ConnectivityTests = ZALDETIA.FENMEROConnectivityTests.FENMEROConnectivityTests;
 using ConnectivitySettings = ZALDETIA.FENMEROConnectivityTests.Properties.Settings;
@@ -7,28 +9,30 @@ namespace Suite.Tests
 {
     public class ConnectivityTestsTests
     {
-        // With both services pointed at a port of this machine where nothing listens, the tests report one
-        // WebServiceConnectionFailure (9002, as OperationType) through the error callback.
+        // Tools > Launch connectivity tests with the installation's settings (the client's bin/SeldaVex.exe.config, read here as
+        // the program's settings read it, under their class's name; its server moved to the stand-in's port as try-client
+        // moves it): with the stand-in away each service is a WebServiceConnectionFailure (9002, as OperationType), reported
+        // once; while it runs both are reached.
         [Fact]
-        public void UnreachableServicesAreReportedAsConnectionFailure()
+        public void InstallationsSettings_ReachTheServerWhileItRuns()
         {
             var settings = ConnectivitySettings.Default;
-            string autoloader = settings.FENMEROConnectivityTests_sAutoloader_AutoloaderServices;
-            string secure = settings.FENMEROConnectivityTests_sSecureService_SecureServices;
-            try
+            string built = Path.Combine(Path.GetDirectoryName(typeof(ConnectivityTestsTests).Assembly.Location), "..", "..", "bin", "SeldaVex.exe.config");
+            using (var server = new DealerServer())
             {
-                settings.FENMEROConnectivityTests_sAutoloader_AutoloaderServices = "http://127.0.0.1:1/FENMEROWebServices/autoloaderservices.asmx";
-                settings.FENMEROConnectivityTests_sSecureService_SecureServices = "http://127.0.0.1:1/FENMEROWebServices/SecureServices.asmx";
-                int[] reported = null;
+                try
+                {
+                    foreach (XElement setting in XElement.Load(built).Element("applicationSettings").Element(typeof(ConnectivitySettings).FullName).Elements("setting"))
+                        settings[(string)setting.Attribute("name")] = ((string)setting.Element("value")).Replace("http://127.0.0.1:8731/", server.Address);
 
-                new ConnectivityTests("Centerpoint", "user", "password", false).RunAllTests(null, codes => reported = codes);
-
-                Assert.Equal(new[] { 9002 }, reported);
-            }
-            finally
-            {
-                settings.FENMEROConnectivityTests_sAutoloader_AutoloaderServices = autoloader;
-                settings.FENMEROConnectivityTests_sSecureService_SecureServices = secure;
+                    Assert.Equal(new[] { 9002 }, new ConnectivityTests("Centerpoint", "dealer", "s3cret", false).RunAllTests(null, null));
+                    server.Start();
+                    Assert.Empty(new ConnectivityTests("Centerpoint", "dealer", "s3cret", false).RunAllTests(null, null));
+                }
+                finally
+                {
+                    settings.Reload();
+                }
             }
         }
     }

@@ -1,5 +1,6 @@
 // The project's settings: the addresses of the web services the connectivity tests reach, as the proxies' settings name
-// them (072's RemoteDataAccess defaults alike). The defaults point at this machine; a site's config overrides them.
+// them (072's RemoteDataAccess defaults alike). The defaults point at this machine; the program's config overrides them
+// (application settings, as 229's and 057's service addresses are): the client's SeldaVex.exe.config names its server.
 namespace ZALDETIA.FENMEROConnectivityTests.Properties
 {
     public sealed partial class Settings : global::System.Configuration.ApplicationSettingsBase
@@ -11,7 +12,7 @@ namespace ZALDETIA.FENMEROConnectivityTests.Properties
             get { return defaultInstance; }
         }
 
-        [global::System.Configuration.UserScopedSettingAttribute()]
+        [global::System.Configuration.ApplicationScopedSettingAttribute()]
         [global::System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1/FENMEROWebServices/autoloaderservices.asmx")]
         public string FENMEROConnectivityTests_sAutoloader_AutoloaderServices
         {
@@ -19,7 +20,7 @@ namespace ZALDETIA.FENMEROConnectivityTests.Properties
             set { this["FENMEROConnectivityTests_sAutoloader_AutoloaderServices"] = value; }
         }
 
-        [global::System.Configuration.UserScopedSettingAttribute()]
+        [global::System.Configuration.ApplicationScopedSettingAttribute()]
         [global::System.Configuration.DefaultSettingValueAttribute("http://127.0.0.1/FENMEROWebServices/SecureServices.asmx")]
         public string FENMEROConnectivityTests_sSecureService_SecureServices
         {
