@@ -56,6 +56,8 @@ namespace AutoloaderServices
 
         private static void Answer(HttpListenerContext oContext)
         {
+            // A look at a service's address (GET, as the connectivity tests make) is answered with its path, as a service's page.
+            if (oContext.Request.HttpMethod == "GET") { oContext.Response.Close(Encoding.UTF8.GetBytes(oContext.Request.Url.AbsolutePath), false); return; }
             XDocument oRequest = XDocument.Load(oContext.Request.InputStream);
             XElement oCall = oRequest.Root.Element(Soap + "Body").Elements().First();
             string sMethod = oCall.Name.LocalName;
