@@ -437,7 +437,7 @@ namespace ZALDETIA.LocalDataAccess {
                     // Update the Project if need be.
                     if (oQD.ProjectInfo.ProjectID > 0)
                     {
-                        AddProject(oQD.ProjectInfo, false);
+                        AddProject(oQD.ProjectInfo, false, pplusConn, myTrans);
                     }
 
                     string errorMessage = "";

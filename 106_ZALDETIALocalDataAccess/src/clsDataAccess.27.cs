@@ -73,9 +73,9 @@ namespace ZALDETIA.LocalDataAccess
                         this.UpdateQuoteChildrenOrParentRelationships(quote, dbConnection, dbTransaction, false);
                         if (quote.ProjectInfo.ProjectID > 0)
                         {
-                            // AddProject takes no connection or transaction, so the project write
-                            // is not part of the rollback above.
-                            AddProject(quote.ProjectInfo, false);
+                            // The project is written in the quote's transaction, so it rolls back
+                            // with the header row.
+                            AddProject(quote.ProjectInfo, false, dbConnection, dbTransaction);
                         }
                         string sFirstError = "";
                         try

@@ -401,11 +401,12 @@ namespace ZALDETIA.LocalDataAccess
 
         #region Projects
 
-            private void DeleteProject(int projectID, DbConnection pplusConn)
+            private void DeleteProject(int projectID, DbConnection pplusConn, DbTransaction trans = null)
             {
                 // ProjectID is passed as a parameter, so only the one project row is removed. An
                 // ID that matches no row deletes nothing.
                 DbCommand command = DBFactory.GetCommand(m_eCenterpointDBType, "delete from Projects WHERE ProjectID = @ProjectID", pplusConn);
+                command.Transaction = trans;
                 command.Parameters.Add(DBFactory.GetParameter(this.m_eCenterpointDBType, "@ProjectID", projectID));
 
                 command.ExecuteNonQuery();

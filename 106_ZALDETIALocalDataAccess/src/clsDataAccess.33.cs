@@ -237,19 +237,22 @@ namespace ZALDETIA.LocalDataAccess
 		}
 
 
-		public void AddProject( ProjectData project , bool saveToFile )
+		public void AddProject( ProjectData project , bool saveToFile , DbConnection pplusConn = null , DbTransaction trans = null )
 		{
 			// The parameters are positional (?), so they must be added in the same order as the
 			// column list below.
 			string sql = "INSERT INTO Projects(ProjectID, ProjectName, PriceOnTable, GainedEntry, HashCode, LastServerUpdate, GainedEntryDate, OpportunityID) VALUES (?, ?, ?, ?, ?, ?, ?, ?)";
 
-			using( DbConnection connection = GetDBConnection() )
+			// A caller's connection (and its transaction) is used as it is, and left open.
+			using( DbConnection ownConnection = pplusConn == null ? GetDBConnection() : null )
 			{
+				DbConnection connection = pplusConn ?? ownConnection;
 				// The existing row with this ProjectID is deleted first, so AddProject acts as an
 				// insert-or-replace.
-				this.DeleteProject( project.ProjectID , connection );
+				this.DeleteProject( project.ProjectID , connection , trans );
 				using( DbCommand command = DBFactory.GetCommand( m_eCenterpointDBType , sql , connection ) )
 				{
+					command.Transaction = trans;
 					command.Parameters.Add( DBFactory.GetParameter( m_eCenterpointDBType , "@ProjectID" , project.ProjectID ) );
 					command.Parameters.Add( DBFactory.GetParameter( m_eCenterpointDBType , "@ProjectName" , project.ProjectName ) );
 					command.Parameters.Add( DBFactory.GetParameter( m_eCenterpointDBType , "@PriceOnTable" , project.PriceOnTable ) );

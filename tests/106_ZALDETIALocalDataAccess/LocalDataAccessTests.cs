@@ -97,6 +97,23 @@ namespace Suite.Tests
 
         // The contact search (File > Edit > Contact with server contacts, the new quote's contact search) finds a stored
         // contact by its last name; its count of matching contacts comes back from SQLite as a 64-bit number.
+        // A quote downloaded from the server whose project has a server id: the project is stored with the quote (the add,
+        // then the edit of a second download), and it leaves the local database free for the next write.
+        [Fact]
+        public void DownloadedQuoteWithAServerProject_StoresTheProject_AndTheNextWriteSucceeds()
+        {
+            clsDataAccess lda = CreateLocalDataAccess(out string folder);
+            clsQuotation quote = new clsQuotation { QuotationID = Guid.NewGuid(), QuotationName = "Porch doors" };
+            quote.ProjectInfo = new ProjectData { ProjectID = 7, ProjectName = "Jones" };
+
+            Assert.True(lda.SaveDownloadedQuote(quote, lda.UserID, null));
+            Assert.True(lda.SaveDownloadedQuote(quote, lda.UserID, null));
+            Assert.Equal(7, lda.GetProjectID("Jones", null));
+            Assert.True(lda.AddQuote(new clsQuotation { QuotationID = Guid.NewGuid(), QuotationName = "Kitchen windows" }));
+            lda.Dispose();
+            Directory.Delete(folder, true);
+        }
+
         [Fact]
         public void ContactSearch_FindsTheStoredContactByItsLastName()
         {
