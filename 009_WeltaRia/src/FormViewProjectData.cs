@@ -36,6 +36,10 @@ namespace WeltaRia
 
             Controls.Add(projectDataControl);
             Controls.Add(buttons);
+            // The form scales its controls as a designer's form does: the project data control takes its layout (the
+            // positions and sizes of its questions, its preferred size) only when it is scaled.
+            AutoScaleDimensions = new SizeF(6F, 13F);
+            AutoScaleMode = AutoScaleMode.Font;
             Text = Strings.Project + " " + project.ProjectName;
             FormBorderStyle = FormBorderStyle.FixedDialog;
             MinimizeBox = MaximizeBox = false;

@@ -240,6 +240,22 @@ namespace Suite.Tests
             Assert.Equal("Dover", loaded.ShipCity);
         }
 
+        // Project info (the project list's OnViewProject) of a project with no questions: the window lays out its (empty) project
+        // data and keeps its OK and Cancel buttons within its client area.
+        [Fact]
+        public void ProjectInfoWindow_WithNoQuestions_ShowsItsButtons()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "pct-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            using (var form = new FormViewProjectData(CreateApp(dir, Guid.NewGuid()), new ProjectData("Jones")))
+            {
+                form.Show();
+                Button ok = (Button)form.AcceptButton, cancel = (Button)form.CancelButton;
+                Assert.True(form.ClientRectangle.Contains(form.RectangleToClient(ok.RectangleToScreen(ok.ClientRectangle))));
+                Assert.True(form.ClientRectangle.Contains(form.RectangleToClient(cancel.RectangleToScreen(cancel.ClientRectangle))));
+            }
+        }
+
         // A new quote saved to the local database is listed under its project and, after a restart (a new application
         // object on the same folder), loads back with its names.
         [Fact]
