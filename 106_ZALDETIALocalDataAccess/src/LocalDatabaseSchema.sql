@@ -276,7 +276,7 @@ CREATE TABLE ProductTreeOverlayImages (ID GUID, ImageLocation TEXT);
 CREATE TABLE ProductTypes (ProductTypeID INT, Name TEXT);
 CREATE TABLE ProjectsAnswers (QuestionID INT, AnswerID INT, AnswerValue TEXT, Deleted INT);
 CREATE TABLE ProjectsQuestions (
-    QuestionID INT, DisplayOrder INT, DisplayName TEXT, ReadOnly INT, QuestionType INT, BusinessSegment TEXT, Required INT,
+    QuestionID INT, DisplayOrder INT, DisplayName TEXT, ReadOnly INT, QuestionType INT, BusinessSegment INT, Required INT,
     Deleted INT
 );
 CREATE TABLE PromotionClientDiscountOverrides (PromotionID INT, ClientID GUID, DiscountID GUID, DiscountPercentage REAL);
