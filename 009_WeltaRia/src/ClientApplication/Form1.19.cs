@@ -296,7 +296,7 @@ namespace WeltaRia.ClientApplication
                         oChildType = AppObject.DataAccess.GetQuoteLimitedInfo(oQuickFindForm.QuoteID, false).ChildType;
                     }
 
-                    if (oChildType == ChildQuoteTypes.Change)
+                    if (oChildType == ChildQuoteTypes.Credit)
                     {
                         clsQuotation oSelectedParentQuote = null;
                         clsQuotation oSelectedChildQuote = null;

@@ -487,8 +487,8 @@ namespace WeltaRia.ClientApplication {
             }
         }
         /// <summary>
-        /// Rules for crediting: neither quote may be open in this form, the parent must be a Base
-        /// quote, and an existing child must be a Credit. A Return child gets its own message that
+        /// Rules for crediting: neither quote may be open in this form, the parent must be an
+        /// ordinary quote (None), and an existing child must be a Credit. A Return child gets its own message that
         /// points to crediting the order. Any refusal returns false.
         /// </summary>
         private bool CreditSelectedQuote(ref clsQuotation oParentQuote, ref clsQuotation oCreditQuote, List<Guid> HiddenLineIDs) {
@@ -500,7 +500,7 @@ namespace WeltaRia.ClientApplication {
 
             if (oParentQuote != null)
             {
-                if (oParentQuote.ChildType != ChildQuoteTypes.Base)
+                if (oParentQuote.ChildType != ChildQuoteTypes.None)
                 {
                     MessageBox.Show(this, WeltaRia.CenterpointResources.Strings.ThisTypeOfQuoteMayNotBeCredited, Text);
                     return false;
@@ -544,13 +544,13 @@ namespace WeltaRia.ClientApplication {
             }
         }
         /// <summary>
-        /// Rules for returns: the parent must be a Base or Change quote, and an existing child must
+        /// Rules for returns: the parent must be an ordinary quote (None), and an existing child must
         /// be a Return. A Credit child gets its own message. A null quote skips its check.
         /// </summary>
         private bool ReturnSelectedQuote(ref clsQuotation oParentQuote, ref clsQuotation oReturnQuote, List<Guid> HiddenLineIDs) {
             if (oParentQuote != null)
             {
-                if (oParentQuote.ChildType != ChildQuoteTypes.Change && oParentQuote.ChildType != ChildQuoteTypes.Base)
+                if (oParentQuote.ChildType != ChildQuoteTypes.None)
                 {
                     MessageBox.Show(this, WeltaRia.CenterpointResources.Strings.ThisTypeOfQuoteMayNotBeReturned, Text);
                     return false;

@@ -80,7 +80,7 @@ namespace WeltaRia.ClientApplication
 
 						// Only normal quotes can be adjusted. Adjustments, credits, returns and
 						// other child types are rejected with their type named in the message.
-						if(quoteToAdjust.ChildType == ChildQuoteTypes.Normal) {
+						if(quoteToAdjust.ChildType == ChildQuoteTypes.None) {
 
 							//
 							// Is this client allowed to make CAs?

@@ -29,7 +29,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         CloseCoupling = 19,
         Pad = 20,
 		// Named by 009 (Form1).
-		Base = 21, Change, ChangeOrder, Complaint, ContractTemplate, LinearProduct, Normal, Parent, PrimaryQuote, PurchaseOrder, Reorder, Service, Source, StdQuote,
+		ChangeOrder = 23, Complaint, ContractTemplate, LinearProduct, Parent = 28, PrimaryQuote, PurchaseOrder, Reorder, Service, Source, StdQuote,
 		// appended for 078 MasterControlQoute (h078b)
 		CommercialCentralServiceChild = 35,
 		OrderService = 36,

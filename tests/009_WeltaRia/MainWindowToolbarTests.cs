@@ -1,0 +1,106 @@
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Windows.Forms;
+using Xunit;
+using ZALDETIA.ApplicationObject;
+using ZALDETIA.CommonLibrary;
+using ZALDETIA.CommonLibrary.Quotation;
+using ZALDETIA.GeneralUI;
+
+namespace Suite.Tests
+{
+    // The dealer's main window, made as CenterpointMain's RunMainForm makes it, on a new local database that the login's
+    // synchronisation has enabled; the test answers the windows it opens as the user would.
+    public class MainWindowToolbarTests
+    {
+        static WeltaRia.ClientApplication.Form1 MainWindow(out clsApplicationObject app, out Guid clientID)
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "mwt-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            app = ProjectTreeAndQuoteTests.CreateApp(dir, Guid.NewGuid());
+            clientID = Guid.NewGuid();
+            app.LocalDataAccess.InsertUsersToClientsRecord(app.User.UserID, clientID);
+            Assert.True(app.LocalDataAccess.AddUser(app.User));
+            app.LocalDataAccess.UpdateUserLastServerLoginTime(app.User.UserID, DateTime.Now);
+            app.LocalDataAccess.GetMID();
+            app.LocalDataAccess.SaveServerTimeStamp(DateTime.Now);
+            app.TranslationConfig = new ZALDETIA.ApplicationConfiguration.TranslationConfiguration(Application.CurrentCulture.Name);   // as the start sets it
+            var form = new WeltaRia.ClientApplication.Form1(dir, app, new WeltaRia.ProgrammingPoints.ProgrammingPoints(), System.Drawing.SystemIcons.Application,
+                LoginState.LoginPass, false, DateTime.Now, TimeSpan.Zero);
+            return form;
+        }
+
+        static void Save(clsApplicationObject app, Guid clientID, string number, ChildQuoteTypes childType, QuoteStatus status = QuoteStatus.Ordered)
+        {
+            PersonalInfoTag tag;
+            tag.gUserID = app.User.UserID;
+            tag.gMachineID = app.User.MachineID;
+            Assert.True(new WeltaRia.SimpleQuoteOperations(app).SaveQuote(new clsQuotation(tag) { QuoteNumber = number, QuotationName = number, ProjectName = "Lee",
+                ClientID = clientID, ChildType = childType, Status = status }, true, true));
+        }
+
+        // Clicks a toolbar button whose job picks a quote in the quote search (the quote numbered so), and gives what the
+        // windows opened after it said: a message's text, or the name of the window's class; each is closed as it opens.
+        static List<string> PickQuote(WeltaRia.ClientApplication.Form1 form, string button, string number)
+        {
+            var seen = new List<string>();
+            var dialogs = new Timer { Interval = 100 };
+            dialogs.Tick += delegate
+            {
+                foreach (Form open in Application.OpenForms.Cast<Form>().Where(f => f != form && f.Visible).ToArray())
+                {
+                    var search = open as FormQuoteSearch;
+                    if (search != null && seen.Count > 0)
+                        search.Close();   // Contract Adj asks again after its answer: the user cancels
+                    else if (search != null)
+                    {
+                        QuoteSearch qs = search.Controls.Find("ctlQuoteSearch", true).OfType<QuoteSearch>().Single();
+                        qs.FindButton.PerformClick();
+                        ListView list = qs.Controls.Find("listView1", true).OfType<ListView>().Single();
+                        list.SelectedItems.Clear();
+                        list.Items.Cast<ListViewItem>().Single(i => i.Text == number).Selected = true;
+                        ((Button)qs.Controls.Find("butOpen", true).Single()).PerformClick();
+                    }
+                    else
+                    {
+                        var box = open as ZALDETIAMessageBox;
+                        seen.Add(box != null ? box.Controls.Find("textBox1", true)[0].Text : open.GetType().Name);
+                        open.Close();
+                    }
+                }
+            };
+            dialogs.Start();
+            // A mouse click on the button raises the toolbar's ItemClicked (Mono's PerformClick doesn't).
+            var toolbar = (ToolStrip)form.Controls.Find("toolBar1", true)[0];
+            typeof(ToolStrip).GetMethod("OnItemClicked", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)
+                .Invoke(toolbar, new object[] { new ToolStripItemClickedEventArgs(toolbar.Items[button]) });
+            dialogs.Stop();
+            return seen;
+        }
+
+        // New Return and Contract Adj take a saved ordinary quote (ChildType None) past their check of the quote's type: the
+        // return's window opens, the adjustment goes on to ask whether the client allows adjustments (both then read the
+        // server's SQL data access, here a mock that answers nothing and no); a child quote of another type (a remake) is
+        // refused by both.
+        [Fact]
+        public void NewReturnAndContractAdj_TakeAnOrdinaryQuote_AndRefuseAChildQuoteOfAnotherType()
+        {
+            clsApplicationObject app;
+            Guid clientID;
+            using (WeltaRia.ClientApplication.Form1 form = MainWindow(out app, out clientID))
+            {
+                Save(app, clientID, "Q-1", ChildQuoteTypes.None);
+                Save(app, clientID, "Q-2", ChildQuoteTypes.Remake);
+                app.RemoteDataAccessSQL = new Moq.Mock<ZALDETIA.IDataAccess.ARemoteDataAccessSQL>().Object;
+                form.Show();
+
+                Assert.Equal("FormLISelect", PickQuote(form, "toolBarButtonNewReturn", "Q-1").Last());
+                Assert.Equal(new[] { "MessageBoxForm" }, PickQuote(form, "toolBarButtonNewReturn", "Q-2"));
+                Assert.Equal(new[] { "Contract adjustments are not enabled for this client" }, PickQuote(form, "toolBarButtonContractAdjustment", "Q-1"));
+                Assert.Equal(new[] { "Cannot create a contract adjustment for a Remake" }, PickQuote(form, "toolBarButtonContractAdjustment", "Q-2"));
+            }
+        }
+    }
+}
