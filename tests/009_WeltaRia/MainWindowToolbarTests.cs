@@ -32,13 +32,13 @@ namespace Suite.Tests
             return form;
         }
 
-        static void Save(clsApplicationObject app, Guid clientID, string number, ChildQuoteTypes childType, QuoteStatus status = QuoteStatus.Ordered)
+        static void Save(clsApplicationObject app, Guid clientID, string number, ChildQuoteTypes childType, QuoteStatus status = QuoteStatus.Ordered, QuoteErrors error = QuoteErrors.None)
         {
             PersonalInfoTag tag;
             tag.gUserID = app.User.UserID;
             tag.gMachineID = app.User.MachineID;
             Assert.True(new WeltaRia.SimpleQuoteOperations(app).SaveQuote(new clsQuotation(tag) { QuoteNumber = number, QuotationName = number, ProjectName = "Lee",
-                ClientID = clientID, ChildType = childType, Status = status }, true, true));
+                ClientID = clientID, ChildType = childType, Status = status, QuoteError = error }, true, true));
         }
 
         // Clicks a toolbar button whose job picks a quote in the quote search (the quote numbered so), and gives what the
@@ -100,6 +100,40 @@ namespace Suite.Tests
                 Assert.Equal(new[] { "MessageBoxForm" }, PickQuote(form, "toolBarButtonNewReturn", "Q-2"));
                 Assert.Equal(new[] { "Contract adjustments are not enabled for this client" }, PickQuote(form, "toolBarButtonContractAdjustment", "Q-1"));
                 Assert.Equal(new[] { "Cannot create a contract adjustment for a Remake" }, PickQuote(form, "toolBarButtonContractAdjustment", "Q-2"));
+            }
+        }
+
+        // "View Retail Quotes with errors" above the project list shows the user's quotes with errors (the main window's
+        // ViewQuoteErrors, which also shows them when the window is first shown); once shown, the main window no longer
+        // stays on top, so the dialogs it opens show above it.
+        [Fact]
+        public void ViewQuotesWithErrors_ShowsThem_AndTheShownMainWindowIsNotOnTop()
+        {
+            clsApplicationObject app;
+            Guid clientID;
+            using (WeltaRia.ClientApplication.Form1 form = MainWindow(out app, out clientID))
+            {
+                Save(app, clientID, "Q-3", ChildQuoteTypes.None, QuoteStatus.None, QuoteErrors.Pricing);
+                int shown = 0;
+                var dialogs = new Timer { Interval = 100 };
+                dialogs.Tick += delegate
+                {
+                    foreach (WeltaRia.FormQuoteErrors errors in Application.OpenForms.OfType<WeltaRia.FormQuoteErrors>().ToArray())
+                    {
+                        shown++;
+                        errors.Close();
+                    }
+                };
+                dialogs.Start();
+                form.Show();
+                for (DateTime end = DateTime.Now.AddSeconds(5); shown == 0 && DateTime.Now < end; System.Threading.Thread.Sleep(50))
+                    Application.DoEvents();
+                Assert.Equal(1, shown);
+                Assert.False(form.TopMost);
+
+                ((Button)form.Controls.Find("projectControl1", true)[0].Controls.Find("button1", true)[0]).PerformClick();
+                Assert.Equal(2, shown);
+                dialogs.Stop();
             }
         }
     }

@@ -486,10 +486,11 @@ namespace WeltaRia.ClientApplication
                 // This should bring the app to the top in Windows 10
                 UIHelper.SetWindowPos(this.Handle, UIHelper.HWND.TopMost, 0, 0, 0, 0, UIHelper.SWP.NOMOVE | UIHelper.SWP.NOSIZE | UIHelper.SWP.SHOWWINDOW);
                 // Going TopMost, then Top, then NoTopMost raises the window above the others and
-                // then drops the always-on-top flag, so it does not stay pinned over other
-                // applications.
+                // then drops the always-on-top flag (the form's own TopMost, which also runs where
+                // user32 doesn't), so it does not stay pinned over other applications and dialogs.
                 UIHelper.SetWindowPos(this.Handle, UIHelper.HWND.Top, 0, 0, 0, 0, UIHelper.SWP.NOMOVE | UIHelper.SWP.NOSIZE | UIHelper.SWP.SHOWWINDOW);
                 UIHelper.SetWindowPos(this.Handle, UIHelper.HWND.NoTopMost, 0, 0, 0, 0, UIHelper.SWP.NOMOVE | UIHelper.SWP.NOSIZE | UIHelper.SWP.SHOWWINDOW);
+                TopMost = false;
             }
 
             // If the contact were launcher crated a quote, then we may need to launch

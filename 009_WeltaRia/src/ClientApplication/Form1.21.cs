@@ -52,6 +52,7 @@ namespace WeltaRia.ClientApplication
 			projectControl1.ImportQuotes += new ProjectControl.OnImportQuotesHandler(this.OnImportQuotes);
 
 			projectControl1.ViewQuoteXML += new ProjectControl.OnViewQuoteXMLHandler(this.OnViewQuoteXML);
+			projectControl1.ViewQuotesWithErrors += new ProjectControl.OnViewQuotesWithErrorsHandler(this.ViewQuoteErrors);
 		
 			projectControl1.ResetQuoteLastUpdate += new ProjectControl.OnResetQuoteLastUpdateHandler(this.OnResetQuoteLastUpdate);
 			projectControl1.ResetQuoteLock += new ProjectControl.OnResetQuoteLockHandler(this.OnResetQuoteLock);

@@ -523,8 +523,8 @@ namespace WeltaRia.ClientApplication
 
                 LoginInitialization(true);
 
-                // The window is kept on top only outside vendor mode. In vendor mode it is shown
-                // and hidden on request by the vendor host.
+                // The window comes up on top (Form1_Shown drops the flag again) only outside vendor
+                // mode. In vendor mode it is shown and hidden on request by the vendor host.
                 if (AppObject.VendorMode == false)
                 {
                     TopMost = true;
