@@ -220,7 +220,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         public override NameGUIDList GetClientsForUser(Guid UserID, bool bManufacturer, bool DisplayIntegrationID)
         {
-            return GetClientsForUser(UserID, bManufacturer, DisplayIntegrationID, ClientFilter.ShowAll);
+            return GetClientsForUser(UserID, bManufacturer, DisplayIntegrationID, ClientFilter.None);
         }
 
         public override NameGUIDList GetClientsForUser(Guid UserID, bool bManufacturer, bool DisplayIntegrationID, ClientFilter filter)
@@ -244,7 +244,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                 // The filter text is joined onto the base query. The user query already has a
                 // WHERE, so it is extended with AND. The all-clients query has none, so it starts
-                // one. A filter no case names adds nothing.
+                // one. ClientFilter.None adds nothing.
                 switch (filter)
                 {
                     case ClientFilter.ShowActive:

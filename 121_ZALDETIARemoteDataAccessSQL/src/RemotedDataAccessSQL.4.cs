@@ -805,12 +805,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
         }
 
         /// <summary>
-        /// This overload applies ClientFilter.ShowAll and reuses the four-argument wrapper, including
+        /// This overload applies ClientFilter.None and reuses the four-argument wrapper, including
         /// its token retry.
         /// </summary>
         public override NameGUIDList GetClientsForUser(Guid UserID, bool Manufacturer, bool DisplayIntegrationID)
         {
-            return GetClientsForUser(UserID, Manufacturer, DisplayIntegrationID, ClientFilter.ShowAll);
+            return GetClientsForUser(UserID, Manufacturer, DisplayIntegrationID, ClientFilter.None);
         }
 
         public override Guid GetClientForUser(Guid UserID)

@@ -475,7 +475,7 @@ namespace ZALDETIA.AdministrativeUI
 
                     // Null columns are omitted rather than written empty. On import the matching
                     // properties are then left unset.
-                    using (DataSet clientsDS = m_oAppObject.RemoteDataAccessSQL.GetAllClients(true, ClientFilter.ShowAll, false))
+                    using (DataSet clientsDS = m_oAppObject.RemoteDataAccessSQL.GetAllClients(true, ClientFilter.None, false))
                     {
                         foreach (DataRow dr in clientsDS.Tables[0].Rows)
                         {

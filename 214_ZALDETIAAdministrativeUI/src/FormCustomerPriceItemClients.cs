@@ -179,7 +179,7 @@ namespace ZALDETIA.AdministrativeUI
 			var clients = new List<Clients>();
 			var clientsDictionary = new Dictionary<System.Guid, Clients>();
 
-			using (var dsClients = this.m_oRemoteDataAccessSQL.GetAllClients(true, ClientFilter.ShowAll))
+			using (var dsClients = this.m_oRemoteDataAccessSQL.GetAllClients(true, ClientFilter.None))
 			{
 				clients = new List<Clients>(dsClients.Tables[0].Rows.Count);
 				clientsDictionary = new Dictionary<System.Guid, Clients>(dsClients.Tables[0].Rows.Count);

@@ -555,7 +555,7 @@ namespace ZALDETIA.WorkflowProject
                 }
                 else
                 {
-                    m_oAppObject.RemoteDataAccess.GetAllClients(out dsClients, ClientFilter.ShowAll);
+                    m_oAppObject.RemoteDataAccess.GetAllClients(out dsClients, ClientFilter.None);
                 }
                 if (dsClients != null && dsClients.Tables.Count > 0)
                 {

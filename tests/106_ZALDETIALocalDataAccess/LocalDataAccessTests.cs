@@ -1,8 +1,11 @@
 using System;
+using System.Data.Common;
 using System.IO;
+using System.Linq;
 using Xunit;
 using ZALDETIA.ApplicationConfiguration;
 using ZALDETIA.CommonLibrary;
+using ZALDETIA.CommonLibrary.NameValue;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.LocalDataAccess;
 
@@ -21,6 +24,40 @@ namespace Suite.Tests
             lda.Initialize(folder + @"\centerpoint.db3");
             lda.UserID = Guid.NewGuid();
             return lda;
+        }
+
+        // A client row as the login's synchronisation leaves it (status null where the server gives none).
+        internal static void AddClient(clsDataAccess lda, Guid id, string name, object status)
+        {
+            using (DbConnection conn = lda.GetDBConnection())
+            using (DbCommand cmd = conn.CreateCommand())
+            {
+                cmd.CommandText = "INSERT INTO Clients (ClientID, ClientName, Status) VALUES (@ClientID, @ClientName, @Status)";
+                foreach (var value in new[] { Tuple.Create("@ClientID", (object)id), Tuple.Create("@ClientName", (object)name), Tuple.Create("@Status", status ?? DBNull.Value) })
+                {
+                    DbParameter p = cmd.CreateParameter();
+                    p.ParameterName = value.Item1;
+                    p.Value = value.Item2;
+                    cmd.Parameters.Add(p);
+                }
+                cmd.ExecuteNonQuery();
+            }
+        }
+
+        // No filter (ClientFilter.None, as the client lists of 121, 214 and 219 ask for all clients) lists a client without
+        // a status and a prospective one; the active filter leaves the prospect out.
+        [Fact]
+        public void ClientsForUser_WithNoFilter_ListClientsWithoutAStatusAndProspects()
+        {
+            clsDataAccess lda = CreateLocalDataAccess(out string folder);
+            Guid unset = Guid.NewGuid(), prospect = Guid.NewGuid();
+            AddClient(lda, unset, "Smith Windows", null);
+            AddClient(lda, prospect, "Lakeside Homes", (int)StatusTypes.Prospect);
+
+            Assert.Equal(new[] { "Lakeside Homes", "Smith Windows" }, lda.GetClientsForUser(lda.UserID, true, false, ClientFilter.None).Cast<NameGUID>().Select(c => c.Name));
+            Assert.Equal(unset, Assert.Single(lda.GetClientsForUser(lda.UserID, true, false, ClientFilter.ShowActive).Cast<NameGUID>()).ID);
+            lda.Dispose();
+            Directory.Delete(folder, true);
         }
 
         [Fact]

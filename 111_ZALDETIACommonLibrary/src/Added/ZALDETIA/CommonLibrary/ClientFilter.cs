@@ -17,6 +17,8 @@ namespace ZALDETIA.CommonLibrary
         AssociatedOnly = 9,
         ShowAllNormal = 10,
         // Named by the parts configurator (099): the sales rep's clients, to choose from under part filtering.
-        SalesRep = 11
+        SalesRep = 11,
+        // No filter: every client the query finds, whatever its status (121's client lists add no condition for it).
+        None = 12
     }
 }
