@@ -36,16 +36,6 @@ namespace WeltaRia
 		private const int FORM_MIN_HEIGHT = 464;
 		private const int FORM_MIN_WIDTH = 768;
 
-		//GetColumnOrderArray constant needed for SendMessage method
-		private const uint LVM_FIRST = 0x1000;
-		private const uint LVM_GETCOLUMNORDERARRAY = LVM_FIRST + 59;
-
-		[System.Runtime.InteropServices.DllImport("user32.dll")]
-		public static extern int SendMessage(
-			IntPtr hwnd, uint msg,//Any valid message
-			uint wParam,//An index
-			uint[] lParam);//An array to tell you where everything is
-
 		private int m_iColumn;
 		System.Windows.Forms.SortOrder m_eSortOrder;
 		List<System.Type> m_oTypes;
@@ -1099,14 +1089,12 @@ namespace WeltaRia
 			// Create the storage array.
 			uint[] lpiArray = new uint[uiNumberOfColumns];
 
-			// Send the Magic Win SDK message. 
+			// Fill it with the column indexes in display order, from each column's own display index.
 			bool bError = true;
 			try
 			{
-				// This needs to be wrapped in a try catch. It would seem that this can fail under certain
-				// circumstances.
-				SendMessage(listClients.Handle, LVM_GETCOLUMNORDERARRAY,
-					uiNumberOfColumns, lpiArray);
+				foreach (ColumnHeader oHeader in this.listClients.Columns)
+					lpiArray[oHeader.DisplayIndex] = Convert.ToUInt32(oHeader.Index);
 
 				bError = false;
 			}
@@ -1117,9 +1105,8 @@ namespace WeltaRia
 
 			if (!bError)
 			{
-				// LVM_GETCOLUMNORDERARRAY returns column indexes in display order, so the
-				// preferences are saved in the order the user dragged the columns into, not in
-				// Columns order.
+				// The array holds column indexes in display order, so the preferences are saved in
+				// the order the user dragged the columns into, not in Columns order.
 				foreach (uint ui in lpiArray)
 				{
 					ColumnHeader oCol = this.listClients.Columns[Convert.ToInt32(ui)];
