@@ -328,7 +328,6 @@ namespace WeltaRia.WebCommon
         None = 12,
         ProjectQuote = 13,
         ProjectScheduler = 14,
-        QuoteCopy = 15,
         QuoteTemplate = 16,
         ServiceOrdering = 17,
         SpecifyReturns = 18,

@@ -9,6 +9,7 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.ApplicationPrefs;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
+using ZALDETIA.GeneralUI;
 
 namespace Suite.Tests
 {
@@ -63,6 +64,46 @@ namespace Suite.Tests
                 ColumnHeader[] shown = clients.Columns.Cast<ColumnHeader>().OrderBy(c => c.DisplayIndex).ToArray();
                 Assert.Equal(new[] { "Name", "Client Number", "Address1" }, shown.Take(3).Select(c => c.Text));
                 Assert.Equal(new[] { "Lakeside Homes", "Smith Windows" }, clients.Items.Cast<ListViewItem>().Select(i => i.SubItems[shown[0].Index].Text).OrderBy(n => n));
+            }
+            Directory.Delete(dir, true);
+        }
+
+        // The window's project Search: the project of the quote found and opened in the search comes back into the window
+        // and to the new quote.
+        [Fact]
+        public void AProjectFoundAndOpenedInTheProjectSearch_FillsTheWindow()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "nq-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            clsApplicationObject app = CreateDealer(dir, out Guid clientID);
+            // What the login's synchronisation leaves, without which the application is disabled and searches nothing.
+            Assert.True(app.LocalDataAccess.AddUser(app.User));
+            app.LocalDataAccess.UpdateUserLastServerLoginTime(app.User.UserID, DateTime.Now);
+            app.LocalDataAccess.GetMID();
+            app.LocalDataAccess.SaveServerTimeStamp(DateTime.Now);
+            PersonalInfoTag tag;
+            tag.gUserID = app.User.UserID;
+            tag.gMachineID = app.User.MachineID;
+            Assert.True(new SimpleQuoteOperations(app).SaveQuote(new clsQuotation(tag) { QuotationName = "Porch doors", ProjectName = "Harbor View", ClientID = clientID }, true, true));
+            var quote = new clsQuotation();
+            using (FormNewQuote window = ShowNewQuote(app, quote))
+            {
+                EventHandler search = null;
+                search = (s, e) =>
+                {
+                    FormQuoteSearch found = Application.OpenForms.OfType<FormQuoteSearch>().SingleOrDefault();
+                    if (found == null || !found.Visible) return;
+                    Application.Idle -= search;
+                    QuoteSearch list = Find<QuoteSearch>(found, "ctlQuoteSearch");
+                    list.FindButton.PerformClick();
+                    Find<ListView>(list, "listView1").Items[0].Selected = true;
+                    Find<Button>(list, "butOpen").PerformClick();
+                };
+                Application.Idle += search;
+                Find<Button>(window, "btnProjSearch").PerformClick();
+
+                Assert.Equal("Harbor View", Find<ComboBox>(window, "comboProjectName").Text);
+                Assert.Equal("Harbor View", quote.ProjectInfo.ProjectName);
             }
             Directory.Delete(dir, true);
         }

@@ -1911,7 +1911,7 @@ namespace ZALDETIA.GeneralUI
 					
                     m_alQuoteArchiveBaseList.Add(qab);
 
-                    if (this.m_eSearchContext == ParadigmPlus.WebCommon.QuoteSearchContext.QuoteCopy)
+                    if (this.m_eSearchContext == ParadigmPlus.WebCommon.QuoteSearchContext.Projects)
                     {
                         // An index of 0 means the item text, and -1 means the column is absent,
                         // which keeps the previous value.
