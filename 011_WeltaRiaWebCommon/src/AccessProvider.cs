@@ -333,9 +333,7 @@ namespace WeltaRia.WebCommon
         SpecifyReturns = 18,
         SpecifyTemplates = 19,
         // Named by 009 (Form1).
-        LoadReturn = 20, Service, Template,
-        // Named by 009 (Form1).
-        ProjectSearch = 23
+        LoadReturn = 20, Service, Template
     }
 
     public enum TwoStepCompanyMarkupTypes

@@ -122,7 +122,7 @@ namespace WeltaRia.ClientApplication
 			else
 			{
 				FormQuoteSearch formProjectSearch = new FormQuoteSearch(oDataAccess, this.AppObject, fIsManufacturer, false, true, false, false, false);
-				formProjectSearch.SearchContext = ParadigmPlus.WebCommon.QuoteSearchContext.ProjectSearch;
+				formProjectSearch.SearchContext = ParadigmPlus.WebCommon.QuoteSearchContext.Projects;
 				DialogResult retVal = formProjectSearch.ShowDialog(this);
 				projectName =  formProjectSearch.ProjectName;
 				opportunityID = formProjectSearch.OpportunityID;

@@ -96,9 +96,9 @@ namespace ZALDETIA.GeneralUI
             NameGUIDList clients = new NameGUIDList();
             if (appObject.User.Manufacturer)
             {
-                // Manufacturers always get every client (ClientFilter.ShowAll).
+                // Manufacturers always get every client (ClientFilter.None).
                 clients = appObject.RemoteDataAccessSQL.GetClientsForUser(appObject.User.UserID,
-                    appObject.User.Manufacturer, true, ClientFilter.ShowAll);
+                    appObject.User.Manufacturer, true, ClientFilter.None);
             }
             else
             {
