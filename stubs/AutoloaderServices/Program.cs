@@ -163,6 +163,7 @@ namespace AutoloaderServices
             AddSyncHandlers();
             AddServerJobHandlers();
             AddBaseCampHandlers();
+            AddUserHandlers();
             // The database updates the server offers, as the XML each of these returns.
             foreach (string sMethod in new[] { "CheckDatabaseUpdate", "CheckBrandedDatabaseUpdate", "CheckSqlToAccessUpdate2" })
                 Handlers.Add(sMethod, a => new object[] { "Success", "ReturnXML", ServerData(sMethod + ".xml", "<DatabaseTables />") });

@@ -32,11 +32,8 @@ namespace AutoloaderServices
             Handlers.Add("FillUserData", FillUserData);
             // The user management service's user records (its unversioned GetUserInfo, as this server's versioning says): for
             // each user asked for (the zipped user elements of the client's serialization), its id, name and the fields of its
-            // file, as the client reads a user; a user without a file is not found, and no users is the empty list.
-            Handlers.Add("GetUserInfo", a => new object[] { Convert.ToBase64String(ZipText(string.Concat(
-                RequestedUsers(a).Where(n => n != null && File.Exists(UserFile(n)))
-                    .Select(n => new XElement("user", new XElement("UserID", new XAttribute("Value", UserId(n))), new XElement("UserName", new XAttribute("Value", n)),
-                        XDocument.Load(UserFile(n)).Root.Elements().Select(f => new XElement(f.Name, new XAttribute("Value", f.Value)))))))) });
+            // file (Users.cs), as the client reads a user; a user not in users.txt is not found, and no users is the empty list.
+            Handlers.Add("GetUserInfo", a => new object[] { Convert.ToBase64String(ZipText(string.Concat(RequestedUsers(a).Where(n => n != null).Select(UserRecord)))) });
             // Whether the user asked for may manage clients: the SecurityXML of its file allows SetupUser or ManageClients.
             Handlers.Add("CheckForClientManagerSecurityLevel", a => new object[] { RequestedUsers(a)
                 .Any(n => n != null && Allows(UserField(n, "SecurityXML"), "SetupUser", "ManageClients")) });

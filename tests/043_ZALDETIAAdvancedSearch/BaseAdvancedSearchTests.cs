@@ -38,5 +38,37 @@ namespace Suite.Tests
                 Directory.Delete(folder, true);
             }
         }
+
+        // Quick find (and the project list's download searches) as FormQuickFind makes its search online: the users the server
+        // associates with the user come through 072's data access (the user itself and those of associations.txt), and a quote
+        // only on the server is found by its number.
+        [Fact]
+        public void QuickFindOnline_ListsTheAssociatedUsersAndFindsAServerQuoteByNumber()
+        {
+            using (var server = new DealerServer())
+            {
+                File.WriteAllText(Path.Combine(server.Folder, "server", "users.txt"), "jdoe s3cret\nann s3cret\nbob s3cret\n");
+                File.WriteAllText(Path.Combine(server.Folder, "server", "associations.txt"), "jdoe ann\n");
+                server.Start();
+                var office = server.Installation("office");
+                var quote = DealerServer.SaveNewQuote(office, "Porch doors", "Patio door");
+                string error = "";
+                Assert.True(new ZALDETIA.QuoteManagement.QuoteServerSave(office).DoServerSave(quote, ref error, true), error);
+                var laptop = server.Installation("laptop");
+                laptop.CreateNetworkMonitor();
+                laptop.StartNetworkMonitor();   // online, as the main window makes the session
+                for (DateTime end = DateTime.Now.AddSeconds(20); !laptop.NetworkIsAvailable && DateTime.Now < end; System.Threading.Thread.Sleep(100)) { }
+
+                var search = new BaseAdvancedSearch(UserManagementDataAccessTests.Id("jdoe"), false, true, laptop.DataAccess, laptop);
+                search.InitializeWebService(new System.Collections.ArrayList { laptop.AppConfig.RemoteServer1 }, laptop.AppConfig.QuoteService);
+                search.Initialize();
+                search.UseWebService = true;
+                Assert.True(search.SearchObject.Set(BaseAdvancedSearch.FieldName.QuoteNumber, quote.UserQuoteNumber));
+
+                Assert.Equal(new[] { "jdoe", "ann" }, search.Users.ConvertAll(u => u.UserName));
+                Assert.Equal(quote.QuotationID.ToString(), Assert.Single(search.DoSearch().SearchResultList).FieldsList[0].Value);
+                laptop.StopNetworkMonitor();
+            }
+        }
     }
 }

@@ -73,7 +73,7 @@ namespace Suite.Tests
     }
 
     // The settings of an installation in the server stand-in's folder, which point the user management service at it.
-    private static clsApplicationConfiguration Configuration(DealerServer server)
+    internal static clsApplicationConfiguration Configuration(DealerServer server)
     {
       new ZALDETIA.CommonLibrary.Security.Encryption().Encrypt("<CONFIGURATION/>", Path.Combine(server.Folder, "Paradigm.config.enc"));
       File.WriteAllText(Path.Combine(server.Folder, "paradigmIP.config"), "<CONFIGURATION><config RemoteServer1=\"" + server.Address +
@@ -82,13 +82,14 @@ namespace Suite.Tests
     }
 
     // The stand-in's user ids are made from the names, as its login gives them.
-    private static Guid Id(string name)
+    internal static Guid Id(string name)
     {
       return new Guid(System.Security.Cryptography.MD5.Create().ComputeHash(Encoding.UTF8.GetBytes(name)));
     }
 
     // The user's record as the client's windows read it (ClassLibrary.GetUserInfo, e.g. Tools > Change password) from the
-    // server's stand-in: the fields of the user's file on the server; a user the server holds no file for is not found.
+    // server's stand-in: the fields of the user's file on the server, none for a user of users.txt alone; a user the server
+    // doesn't know is not found.
     [Fact]
     public void UserInfoIsReadFromTheServersUserFile()
     {
@@ -106,7 +107,29 @@ namespace Suite.Tests
         Assert.Equal("jdoe", info.UserName);
         Assert.Equal("Smith Windows", info.CompanyName);
         Assert.Equal("Y", info.CustomField1);
-        Assert.Null(ClassLibrary.GetUserInfo(config, new ZALDETIA.User.clsUser { UserID = Id("ann"), UserName = "ann" }));
+        Assert.Equal("ann", ClassLibrary.GetUserInfo(config, new ZALDETIA.User.clsUser { UserID = Id("ann"), UserName = "ann" }).UserName);
+        Assert.Null(ClassLibrary.GetUserInfo(config, new ZALDETIA.User.clsUser { UserID = Id("bob"), UserName = "bob" }));
+      }
+    }
+
+    // Tools > Change password's Submit (ChangePassword.OnClickSubmit: the user's record with the new password, through the web
+    // data access) on a server of users.txt alone: the next login takes the new password and refuses the old one.
+    [Fact]
+    public void AChangedPasswordIsTheOneTheNextLoginTakes()
+    {
+      using (var server = new DealerServer())
+      {
+        File.WriteAllText(Path.Combine(server.Folder, "server", "users.txt"), "jdoe s3cret\n");
+        server.Start();
+        var config = Configuration(server);
+        Func<string, ZALDETIA.User.clsUser> user = password => new ZALDETIA.User.clsUser { UserID = Id("jdoe"), UserName = "jdoe", Password = password };
+
+        WeltaRia.WebCommon.UserDataMgt record = ClassLibrary.GetUserInfo(config, user("s3cret"));
+        record.Password = "n3wer";
+        ClassLibrary.CreateWebDataAccess(config, user("s3cret")).UpdatePassword(record, config.PasswordExpirationDaysExternal, out byte[] salt);
+
+        Assert.Equal(WeltaRia.WebCommon.ReturnCodes.Success, new ZALDETIA.RemoteDataAccess.RemoteDataAccess(config, user("n3wer")).AuthenticateUser(null, config.WebAuthenticationKey));
+        Assert.NotEqual(WeltaRia.WebCommon.ReturnCodes.Success, new ZALDETIA.RemoteDataAccess.RemoteDataAccess(config, user("s3cret")).AuthenticateUser(null, config.WebAuthenticationKey));
       }
     }
 
