@@ -56,7 +56,9 @@ namespace AutoloaderServices
             Handlers.Add("GetCompressedData", a => {
                 byte[] aPackage = TakePackage(a["dataID"]);
                 return new object[] { aPackage == null ? "" : Convert.ToBase64String(aPackage) }; });
-            Handlers.Add("GetUserCacheOptions", a => new object[] { "Success", "cacheOptions", "" });
+            // The user's data cache options, as user management saved them (cacheoptions/NAME.xml, Users.cs), none without the file.
+            Handlers.Add("GetUserCacheOptions", a => new object[] { "Success", "sSerializedCacheOptions",
+                ServerData(Path.Combine("cacheoptions", UserName(new Guid(a["UserID"])) + ".xml"), "") });
             Handlers.Add("GetUserGroups", a => new object[] { "Success", "gl", Records("Groups.xml")
                 .Where(g => (string)g.Element("GroupID") == UserField(UserName(new Guid(a["UserID"])), "GroupID")) });
             // The configurators' preferences and global changes: for each folder configurators/ID/, its preferences.xml,

@@ -133,6 +133,26 @@ namespace Suite.Tests
       }
     }
 
+    // Data cache options saved for a user in Tools > User management (EditDataCacheOptions, through the user management
+    // data access) are the ones the user's next login takes when it fills the user's record.
+    [Fact]
+    public void CacheOptionsSavedForAUserAreTheOnesItsLoginTakes()
+    {
+      using (var server = new DealerServer())
+      {
+        File.WriteAllText(Path.Combine(server.Folder, "server", "users.txt"), "jdoe s3cret\n");
+        server.Start();
+        var config = Configuration(server);
+        var jdoe = new ZALDETIA.User.clsUser { UserID = Id("jdoe"), UserName = "jdoe", Password = "s3cret" };
+        new UserManagementDataAccess(config, jdoe).UpdateUserCacheOptions(jdoe.UserID, Guid.Empty, new ZALDETIA.CommonLibrary.DataCacheOptions { QuoteCacheEnabled = true });
+
+        var login = new ZALDETIA.RemoteDataAccess.RemoteDataAccess(config, jdoe);
+        Assert.Equal(WeltaRia.WebCommon.ReturnCodes.Success, login.AuthenticateUser(null, config.WebAuthenticationKey));
+        Assert.Equal(WeltaRia.WebCommon.ReturnCodes.Success, login.FillUserClass());
+        Assert.True(jdoe.CacheOptions.QuoteCacheEnabled);
+      }
+    }
+
     // Tools > Client management as it opens: the user may manage clients (ManageClients in the security of its file on the
     // server), and the list holds its clients with their names and numbers; a user without that right is refused.
     [Fact]
