@@ -1,9 +1,9 @@
 // The stand-in's answers to the dealer's server jobs (QuoteService.asmx and the quote calls of SecureServices.asmx): save
 // a quote to the server and download it, order, certify, lead time and booking, the server's messages, the archive
-// restore, the quote search, a project's id, data, last change and lock, a quote's related quotes, the support files,
-// the PK download list and the PK downloads. The server keeps what it is sent and answers from it; it decides no business
-// rule: an order, certify, lead time or booking request is accepted, and the answer carries the status it moves the
-// quote to and the quote's own values.
+// restore, the quote search, a project's id, data, last change and lock, a quote's related quotes and what its child quotes
+// take of its lines, the support files, the PK download list and the PK downloads. The server keeps what it is sent and
+// answers from it; it decides no business rule: an order, certify, lead time or booking request is accepted, and the
+// answer carries the status it moves the quote to and the quote's own values.
 // In SERVERFOLDER, optional: pkversions.xml: the PK versions offered (an ArrayOfPKVersionInfo, one PKVersionInfo a
 // version: ConfiguratorID, Version, VersionID, ReleaseDate, PKType, ...); synchronizedpkbrandversions.xml: each PK version's
 // brands and whether it is a transformation release (a SynchronizedPKBrandVersionInfoList, one SynchronizedPKBrandVersionInfoEntry
@@ -173,6 +173,24 @@ namespace AutoloaderServices
                 return new object[] { "Success", "QIDs", GuidList(HeldQuotes().SelectMany(q => q.Elements("parentquotes").Concat(q.Elements("childquotes")).Elements("quote"))
                     .Select(r => new[] { new Guid((string)r.Element("parentid")), new Guid((string)r.Element("childid")) }).Where(r => r.Contains(gQuote))
                     .SelectMany(r => r).Where(g => g != gQuote).Distinct()) }; });
+            // What the child quotes of the types asked for (an IntList of the client's ChildQuoteTypes numbers) take of a quote's
+            // lines: the held quotes of those types that name it their parent, each of their lines that names its source line
+            // (SourceLineItem), a row of that line and the sum of their quantities (Used; a return's are negative), as a DataSet.
+            Handlers.Add("SumOfLineItems", a => {
+                Guid gQuote = new Guid(a["gQuoteID"]);
+                string[] aTypes = XElement.Parse(Inflated(a["outputSerializationString"])).Elements("I").Select(i => i.Value).ToArray();
+                System.Data.DataSet oSet = new System.Data.DataSet();
+                System.Data.DataTable oSums = oSet.Tables.Add("SumOfLineItems");
+                oSums.Columns.Add("SourceLineItem", typeof(Guid));
+                oSums.Columns.Add("Used", typeof(double));
+                foreach (IGrouping<Guid, XElement> oSource in HeldQuotes().Where(q => aTypes.Contains((string)q.Element("childtype") ?? "0") && q.Elements("parentquotes")
+                        .Elements("quote").Any(r => new Guid((string)r.Element("parentid")) == gQuote)).SelectMany(q => LineFiles(new Guid(Value(q, "id"))))
+                        .Where(f => !LineDeleted(f)).SelectMany(f => LineXml(f).Descendants("lineitem")).Where(i => Value(i, "SourceLineItem") != null)
+                        .GroupBy(i => new Guid(Value(i, "SourceLineItem"))))
+                    oSums.Rows.Add(oSource.Key, oSource.Sum(i => Math.Abs(double.Parse(Value(i, "quantity") ?? "0", CultureInfo.InvariantCulture))));
+                StringWriter oText = new StringWriter();
+                oSet.WriteXml(oText, System.Data.XmlWriteMode.WriteSchema);
+                return new object[] { "Success", "outputSerializationString", Compressed(oText.ToString()) }; });
             Handlers.Add("SaveCompressedLinesToServer", SaveLines);
             // A quote saved: it gets its number if it has none, and the time it changed.
             foreach (string sMethod in new[] { "SaveCompressedQuoteToServer3", "SaveCompressedQuoteToServer4" })

@@ -8,6 +8,7 @@ using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.GeneralUI;
+using ZALDETIA.QuoteManagement;
 
 namespace Suite.Tests
 {
@@ -15,11 +16,12 @@ namespace Suite.Tests
     // synchronisation has enabled; the test answers the windows it opens as the user would.
     public class MainWindowToolbarTests
     {
-        static WeltaRia.ClientApplication.Form1 MainWindow(out clsApplicationObject app, out Guid clientID)
+        // (With a server, the dealer's installation that works with it.)
+        static WeltaRia.ClientApplication.Form1 MainWindow(out clsApplicationObject app, out Guid clientID, DealerServer server = null)
         {
-            string dir = Path.Combine(Path.GetTempPath(), "mwt-" + Guid.NewGuid().ToString("N"));
+            string dir = server == null ? Path.Combine(Path.GetTempPath(), "mwt-" + Guid.NewGuid().ToString("N")) : Path.Combine(server.Folder, "office");
             Directory.CreateDirectory(dir);
-            app = ProjectTreeAndQuoteTests.CreateApp(dir, Guid.NewGuid());
+            app = server == null ? ProjectTreeAndQuoteTests.CreateApp(dir, Guid.NewGuid()) : server.Installation("office");
             clientID = Guid.NewGuid();
             app.LocalDataAccess.InsertUsersToClientsRecord(app.User.UserID, clientID);
             Assert.True(app.LocalDataAccess.AddUser(app.User));
@@ -32,13 +34,18 @@ namespace Suite.Tests
             return form;
         }
 
-        static void Save(clsApplicationObject app, Guid clientID, string number, ChildQuoteTypes childType, QuoteStatus status = QuoteStatus.Ordered, QuoteErrors error = QuoteErrors.None)
+        static clsQuotation Save(clsApplicationObject app, Guid clientID, string number, ChildQuoteTypes childType, QuoteStatus status = QuoteStatus.Ordered, QuoteErrors error = QuoteErrors.None,
+            clsLineItemMaster line = null)
         {
             PersonalInfoTag tag;
             tag.gUserID = app.User.UserID;
             tag.gMachineID = app.User.MachineID;
-            Assert.True(new WeltaRia.SimpleQuoteOperations(app).SaveQuote(new clsQuotation(tag) { QuoteNumber = number, QuotationName = number, ProjectName = "Lee",
-                ClientID = clientID, ChildType = childType, Status = status, QuoteError = error }, true, true));
+            var quote = new clsQuotation(tag) { QuoteNumber = number, UserQuoteNumber = number, QuotationName = number, ProjectName = "Lee",
+                ClientID = clientID, ChildType = childType, Status = status, QuoteError = error };
+            if (line != null)
+                quote.AddLineItemMaster(line);
+            Assert.True(new WeltaRia.SimpleQuoteOperations(app).SaveQuote(quote, true, true));
+            return quote;
         }
 
         // Clicks a toolbar button whose job picks a quote in the quote search (the quote numbered so), and gives what the
@@ -67,6 +74,8 @@ namespace Suite.Tests
                     {
                         var box = open as ZALDETIAMessageBox;
                         seen.Add(box != null ? box.Controls.Find("textBox1", true)[0].Text : open.GetType().Name);
+                        foreach (DataGridView grid in open.Controls.Find("dataGridViewLI", true))   // the return window's available quantities
+                            seen.AddRange(grid.Rows.Cast<DataGridViewRow>().Select(r => r.Cells["columnAvailableQuantity"].Value).Where(v => v != null).Select(Convert.ToString));
                         open.Close();
                     }
                 }
@@ -80,10 +89,9 @@ namespace Suite.Tests
             return seen;
         }
 
-        // New Return and Contract Adj take a saved ordinary quote (ChildType None) past their check of the quote's type: the
-        // return's window opens, the adjustment goes on to ask whether the client allows adjustments (both then read the
-        // server's SQL data access, here a mock that answers nothing and no); a child quote of another type (a remake) is
-        // refused by both.
+        // Contract Adj takes a saved ordinary quote (ChildType None) past its check of the quote's type: it goes on to ask
+        // whether the client allows adjustments (the server's SQL data access, here a mock that answers no); a child quote of
+        // another type (a remake) is refused by it and by New Return (which takes an ordinary one, below).
         [Fact]
         public void NewReturnAndContractAdj_TakeAnOrdinaryQuote_AndRefuseAChildQuoteOfAnotherType()
         {
@@ -96,10 +104,40 @@ namespace Suite.Tests
                 app.RemoteDataAccessSQL = new Moq.Mock<ZALDETIA.IDataAccess.ARemoteDataAccessSQL>().Object;
                 form.Show();
 
-                Assert.Equal("FormLISelect", PickQuote(form, "toolBarButtonNewReturn", "Q-1").Last());
                 Assert.Equal(new[] { "MessageBoxForm" }, PickQuote(form, "toolBarButtonNewReturn", "Q-2"));
                 Assert.Equal(new[] { "Contract adjustments are not enabled for this client" }, PickQuote(form, "toolBarButtonContractAdjustment", "Q-1"));
                 Assert.Equal(new[] { "Cannot create a contract adjustment for a Remake" }, PickQuote(form, "toolBarButtonContractAdjustment", "Q-2"));
+            }
+        }
+
+        // A dealer's New Return on an ordered ordinary quote that the server holds: the return window shows each line's
+        // available quantity, what the server's returns of the quote have not taken of it (the dealer asks the server through
+        // its remote data access).
+        [Fact]
+        public void DealersNewReturn_ShowsWhatTheServersReturnsLeftOfEachLine()
+        {
+            using (var server = new DealerServer())
+            {
+                server.Start();
+                clsApplicationObject app;
+                Guid clientID;
+                using (WeltaRia.ClientApplication.Form1 form = MainWindow(out app, out clientID, server))
+                {
+                    var door = new clsLineItem { Quantity = 5 };
+                    var lim = new clsLineItemMaster { Quantity = 5 };
+                    lim.AddLineItem(door);
+                    clsQuotation order = Save(app, clientID, "Q-4", ChildQuoteTypes.None, line: lim);
+                    lim = new clsLineItemMaster { Quantity = -2 };
+                    lim.AddLineItem(new clsLineItem { Quantity = -2, SourceLineItem = door.LineItemID });
+                    clsQuotation earlier = Save(app, clientID, "Q-4-R1", ChildQuoteTypes.Return, line: lim);
+                    earlier.ParentQuotes.Add(new QuoteRelationShip { ParentID = order.QuotationID, ChildID = earlier.QuotationID });
+                    string error = "";
+                    Assert.True(new QuoteServerSave(app).DoServerSave(order, ref error, true), error);
+                    Assert.True(new QuoteServerSave(app).DoServerSave(earlier, ref error, true), error);
+                    form.Show();
+
+                    Assert.Equal(new[] { "FormLISelect", "3" }, PickQuote(form, "toolBarButtonNewReturn", "Q-4").SkipWhile(s => s != "FormLISelect"));
+                }
             }
         }
 

@@ -354,7 +354,11 @@ namespace WeltaRia.ClientApplication
                 ChildTypes.Add(ChildQuoteTypes.ChangeOrder);
 
                 //get the sum of line items to show available quantity
-                System.Data.DataSet ds = appObject.RemoteDataAccessSQL.SumOfLineItems(parentQuote.QuotationID, ChildTypes);
+                System.Data.DataSet ds = new System.Data.DataSet();
+                if (appObject.User.Manufacturer)
+                    ds = appObject.RemoteDataAccessSQL.SumOfLineItems(parentQuote.QuotationID, ChildTypes);
+                else
+                    appObject.RemoteDataAccess.SumOfLineItems(parentQuote.QuotationID, ChildTypes, ref ds);
                 setup.SQDs.Add(new SQDColAvailableQuantity(ds));
 
                 if (returnQuote != null)
