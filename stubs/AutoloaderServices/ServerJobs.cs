@@ -175,7 +175,7 @@ namespace AutoloaderServices
                     .SelectMany(r => r).Where(g => g != gQuote).Distinct()) }; });
             // What the child quotes of the types asked for (an IntList of the client's ChildQuoteTypes numbers) take of a quote's
             // lines: the held quotes of those types that name it their parent, each of their lines that names its source line
-            // (SourceLineItem), a row of that line and the sum of their quantities (Used; a return's are negative), as a DataSet.
+            // (SourceLineItem), a row of that line and the sum of their quantities without sign (Used; a return keeps them negative).
             Handlers.Add("SumOfLineItems", a => {
                 Guid gQuote = new Guid(a["gQuoteID"]);
                 string[] aTypes = XElement.Parse(Inflated(a["outputSerializationString"])).Elements("I").Select(i => i.Value).ToArray();
