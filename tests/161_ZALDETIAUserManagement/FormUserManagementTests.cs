@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Reflection;
-using System.Threading;
 using System.Windows.Forms;
 using Xunit;
 using WeltaRia.WebCommon;
@@ -45,15 +44,11 @@ namespace Suite.Tests
                         Field<DataGridView>(change, "dgvUsers").Rows[1].Cells[0].Value = true;
                         foreach (DataGridViewRow row in Field<DataGridView>(change, "dgvPermissions").Rows)
                             row.Cells[0].Value = ((SecuritySettings)row.Tag).SecurityName == "ManageClients";
-                        bool applied = false;
-                        new Thread(() => // the user confirms the message that the changes are applied, once it takes clicks
-                        {
-                            LoginToMainWindowTests.Run("timeout", "60 xdotool search --sync --name \"^Global Security Settings$\"", out _);
-                            for (; !applied; Thread.Sleep(500))
-                                LoginToMainWindowTests.Click("OK");
-                        }) { IsBackground = true }.Start();
+                        var confirm = new System.Windows.Forms.Timer { Interval = 200 };   // the user closes the message that the changes are applied
+                        confirm.Tick += delegate { foreach (Form box in Application.OpenForms.Cast<Form>().Where(f => f.Text == "Global Security Settings").ToArray()) box.Close(); };
+                        confirm.Start();
                         typeof(FormGlobalPermissionChange).GetMethod("ApplyCurrentChanges", BindingFlags.NonPublic | BindingFlags.Instance).Invoke(change, null);
-                        applied = true;
+                        confirm.Stop();
                     }
                 }
                 Assert.Contains("ManageClients", ClassLibrary.GetUserInfo(config, new clsUser { UserID = UserManagementDataAccessTests.Id("ann"), UserName = "ann" }).SecurityXML);

@@ -67,6 +67,7 @@ namespace WeltaRia.ClientApplication
             this.toolbarButtonCreateQuoteFromOpportunity.Enabled =
                 !bAppDisabled && !AppObject.User.ValidateSecurity("CannotImportOpportunity");
             this.toolBarButtonContractAdjustment.Enabled = !bAppDisabled;
+            this.toolBarButtonContractAdjustment.Visible = ContractAdjustmentButtonVisible();
 
             this.toolBarButtonServiceOrder.Enabled =
                 !bAppDisabled && AppObject.NetworkIsAvailable;
