@@ -41,7 +41,7 @@ namespace ZALDETIA.UserManagement
             this.m_oAppObject = appObject;
             this.Icon = icon;
 
-            // --The users this user manages, all groups, and the groups they may be given.
+            // --The users this user manages, the user's own record, and the groups they may be given.
             UserManagementDataAccess userManagementDataAccess = new UserManagementDataAccess(appConfig, user);
             this.m_oUserList = userManagementDataAccess.GetUsersCorrespondingTo(userID, user.Manufacturer, "", "", "", Guid.Empty, false);
             this.m_oCurrentUser = (userManagementDataAccess.GetUserInfo(userID))[0];

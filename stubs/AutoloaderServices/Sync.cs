@@ -57,8 +57,7 @@ namespace AutoloaderServices
                 byte[] aPackage = TakePackage(a["dataID"]);
                 return new object[] { aPackage == null ? "" : Convert.ToBase64String(aPackage) }; });
             // The user's data cache options, as user management saved them (cacheoptions/NAME.xml, Users.cs), none without the file.
-            Handlers.Add("GetUserCacheOptions", a => new object[] { "Success", "sSerializedCacheOptions",
-                ServerData(Path.Combine("cacheoptions", UserName(new Guid(a["UserID"])) + ".xml"), "") });
+            Handlers.Add("GetUserCacheOptions", a => new object[] { "Success", "sSerializedCacheOptions", CacheOptions(new Guid(a["UserID"])) });
             Handlers.Add("GetUserGroups", a => new object[] { "Success", "gl", Records("Groups.xml")
                 .Where(g => (string)g.Element("GroupID") == UserField(UserName(new Guid(a["UserID"])), "GroupID")) });
             // The configurators' preferences and global changes: for each folder configurators/ID/, its preferences.xml,
@@ -113,8 +112,7 @@ namespace AutoloaderServices
         /// <summary>The names of the users a user management call asks for (the zipped user elements of its data), null for one not known.</summary>
         private static IEnumerable<string> RequestedUsers(Dictionary<string, string> a)
         {
-            return XElement.Parse("<users>" + UnzipText(Convert.FromBase64String(a["data"])) + "</users>").Elements("user")
-                .Select(u => UserName(new Guid((string)u.Element("UserID").Attribute("Value"))));
+            return SentUsers(a).Select(u => UserName(new Guid((string)u.Element("UserID").Attribute("Value"))));
         }
 
         /// <summary>A security document allows one of the actions: its element of that name (in any case) has the value true, 1 or 3.</summary>

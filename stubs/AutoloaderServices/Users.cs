@@ -63,8 +63,11 @@ namespace AutoloaderServices
             // The user management service's GetUserCacheOptions (userID, machineID; zipped, empty when none is kept) shares its
             // name with the secure service's (UserID, MachineID), which Sync.cs answers.
             Func<Dictionary<string, string>, object[]> fnSecureCacheOptions = Handlers["GetUserCacheOptions"];
-            Handlers["GetUserCacheOptions"] = a => !a.ContainsKey("userID") ? fnSecureCacheOptions(a) : new object[] {
-                UserName(new Guid(a["userID"])) == null || !File.Exists(CacheOptionsFile(UserName(new Guid(a["userID"])))) ? "" : ZippedBase64(File.ReadAllText(CacheOptionsFile(UserName(new Guid(a["userID"]))))) };
+            Handlers["GetUserCacheOptions"] = a => {
+                if (!a.ContainsKey("userID"))
+                    return fnSecureCacheOptions(a);
+                string sOptions = CacheOptions(new Guid(a["userID"]));
+                return new object[] { sOptions == "" ? "" : ZippedBase64(sOptions) }; };
             // A user's record is locked by the session that asks, unless another session holds it.
             Handlers.Add("GetLock", a => {
                 Guid gUser = new Guid(RecordField(SentUser(a), "UserID"));
@@ -99,10 +102,16 @@ namespace AutoloaderServices
             return oRecord;
         }
 
+        /// <summary>The user records a user management call sends (its zipped data).</summary>
+        private static IEnumerable<XElement> SentUsers(Dictionary<string, string> a)
+        {
+            return XElement.Parse("<users>" + UnzipText(Convert.FromBase64String(a["data"])) + "</users>").Elements("user");
+        }
+
         /// <summary>The user record a user management call sends (the first of its zipped data).</summary>
         private static XElement SentUser(Dictionary<string, string> a)
         {
-            return XElement.Parse("<users>" + UnzipText(Convert.FromBase64String(a["data"])) + "</users>").Element("user");
+            return SentUsers(a).FirstOrDefault();
         }
 
         /// <summary>A field of a user record, empty when it has none.</summary>
@@ -126,6 +135,12 @@ namespace AutoloaderServices
         private static string CacheOptionsFile(string sUser)
         {
             return Path.Combine(s_sFolder, "cacheoptions", sUser + ".xml");
+        }
+
+        /// <summary>The data cache options kept for the user of this id (its serialization), empty when none are.</summary>
+        private static string CacheOptions(Guid gUser)
+        {
+            return ServerData(CacheOptionsFile(UserName(gUser)), "");
         }
     }
 }
