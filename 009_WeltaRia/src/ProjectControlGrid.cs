@@ -2482,14 +2482,10 @@ namespace WeltaRia
                     }
                 }
             }
-            // Rows are removed in ascending index order, so each removal shifts the later rows up
-            // by one. Subtracting the running offset maps each saved row's stale index to its
-            // current one. For example, children at 3, 5 and 9 are removed at 3, 4 and 7.
-            int offset = 0;
+            // A row's index follows the removals before it, so each row is removed at its own index.
             foreach (iGRow row in childRowsToRemove)
             {
-                iGridProjects.Rows.RemoveAt(row.Index - offset);
-                ++offset;
+                iGridProjects.Rows.RemoveAt(row.Index);
             }
         }
 
@@ -2546,13 +2542,10 @@ namespace WeltaRia
                     }
                 }
             }
-            // The same offset correction as in BeforeContentsGrouped applies, for the same
-            // ascending-index removal.
-            int offset = 0;
+            // As in BeforeContentsGrouped, each row is removed at its own index.
             foreach (iGRow row in childRowsToRemove)
             {
-                this.iGridProjects.Rows.RemoveAt(row.Index - offset);
-                ++offset;
+                this.iGridProjects.Rows.RemoveAt(row.Index);
             }
         }
 

@@ -92,7 +92,7 @@ namespace Suite.Tests
         // Contract Adj takes a saved ordinary quote (ChildType None) past its check of the quote's type: it goes on to ask
         // whether the client allows adjustments (the server's SQL data access, here a mock that answers no); a child quote of
         // another type (a remake) is refused by it and by New Return (which takes an ordinary one, below). The toolbar shows
-        // Contract Adj only to a manufacturer with the feature and its right: not to this dealer.
+        // Contract Adj only to a manufacturer with the feature and its right: not to this dealer; and Reject only for an open quote.
         [Fact]
         public void NewReturnAndContractAdj_TakeAnOrdinaryQuote_AndRefuseAChildQuoteOfAnotherType()
         {
@@ -105,7 +105,9 @@ namespace Suite.Tests
                 app.RemoteDataAccessSQL = new Moq.Mock<ZALDETIA.IDataAccess.ARemoteDataAccessSQL>().Object;
                 form.Show();
 
-                Assert.False(((ToolStrip)form.Controls.Find("toolBar1", true)[0]).Items["toolBarButtonContractAdjustment"].Available);
+                var toolbar = (ToolStrip)form.Controls.Find("toolBar1", true)[0];
+                Assert.False(toolbar.Items["toolBarButtonContractAdjustment"].Available);
+                Assert.False(toolbar.Items["toolBarButtonReject"].Available);   // no quote open to reject
                 Assert.Equal(new[] { "MessageBoxForm" }, PickQuote(form, "toolBarButtonNewReturn", "Q-2"));
                 Assert.Equal(new[] { "Contract adjustments are not enabled for this client" }, PickQuote(form, "toolBarButtonContractAdjustment", "Q-1"));
                 Assert.Equal(new[] { "Cannot create a contract adjustment for a Remake" }, PickQuote(form, "toolBarButtonContractAdjustment", "Q-2"));

@@ -192,6 +192,42 @@ namespace Suite.Tests
             }
         }
 
+        // An ordered quote with two child quotes (a return and a remake, as File > Import quote brings them with their parent):
+        // its project shows it once, its child quotes once each under it, and both expand (the grid the tree is built from
+        // takes the child rows out and puts them back under their parents when it groups its rows by project).
+        [Fact]
+        public void QuoteWithTwoChildQuotes_ShowsOnceUnderItsProject_WithEachChildOnceUnderIt()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "pct-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(dir);
+            clsApplicationObject app = CreateAppWithClient(dir, Guid.NewGuid());
+            var sqo = new SimpleQuoteOperations(app);
+            PersonalInfoTag tag;
+            tag.gUserID = app.User.UserID;
+            tag.gMachineID = app.User.MachineID;
+            var parent = new clsQuotation(tag) { QuotationName = "Porch order", ProjectName = "Lee", ClientID = DealerClientID, Status = QuoteStatus.Ordered };
+            var children = new[] { ChildQuoteTypes.Return, ChildQuoteTypes.Remake }.Select(type =>
+                new clsQuotation(tag) { QuotationName = type.ToString(), ProjectName = "Lee", ClientID = DealerClientID, ChildType = type }).ToArray();
+            foreach (clsQuotation child in children)
+            {
+                parent.ChildQuotes.Add(new QuoteRelationShip { ParentID = parent.QuotationID, ChildID = child.QuotationID });
+                child.ParentQuotes.Add(new QuoteRelationShip { ParentID = parent.QuotationID, ChildID = child.QuotationID });
+            }
+            foreach (clsQuotation quote in children.Prepend(parent))
+                Assert.True(sqo.SaveQuote(quote, true, true));
+            using (var form = new Form())
+            {
+                ProjectControl pc = ShowProjectControl(form, app, sqo);
+                TreeNode lee = TreeOf(pc).Nodes.Cast<TreeNode>().Single(n => n.Text == "Lee");
+                TreeNode order = Assert.Single(lee.Nodes.Cast<TreeNode>());
+                Assert.Equal("Porch order", order.Text);
+                Assert.Equal(new[] { "Remake", "Return" }, order.Nodes.Cast<TreeNode>().Select(n => n.Text).OrderBy(t => t));
+                lee.Expand();
+                order.Expand();
+                Assert.True(order.IsExpanded);
+            }
+        }
+
         // A download folder the configuration shows (the quote shells): at login the tree asks the main window to download its
         // quotes, the quotes downloaded for it show under the folder, and logging off cancels the update while it runs.
         [Fact]
