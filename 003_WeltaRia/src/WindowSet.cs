@@ -208,7 +208,7 @@ namespace WeltaRia
 
 		#region Field Mulls Custom Mullcap Filter
 
-		private ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes m_eFilterType = ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.None;
+		private ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes m_eFilterType = ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotFiltered;
         #endregion 
 		private ZALDETIA.CommonLibrary.ProductGroups.clsProductGroup m_oActiveProductGroup = null;
 		// Related window field used to mull windows that are 
@@ -297,7 +297,7 @@ namespace WeltaRia
             alHiddenWindowsetStandardGroups = new ZALDETIA.CommonLibrary.ZALDETIAArrayList();
             m_oTipToTipDimensions = new WeltaRia.DimensionList();
 
-			m_eFilterType = ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.None;
+			m_eFilterType = ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotFiltered;
 			m_oActiveProductGroup = null;
 
 			m_iAssociatedWID = -1;

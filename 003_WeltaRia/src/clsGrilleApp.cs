@@ -69,7 +69,7 @@ namespace WeltaRia
       gID = Guid.NewGuid();
       limitationerrors = new LimitationList();
       alEmailMessages = new EmailMessageList();
-      m_eFilterType = FilteringTypes.None;
+      m_eFilterType = FilteringTypes.NotFiltered;
       // The default visibility is captured from the initial visible flag, which is true.
       m_DefaultVisible = bVisible;
       m_sHelpDescription = "";
@@ -518,9 +518,9 @@ namespace WeltaRia
 				if (m_eFilterType == FilteringTypes.Expression)
 						return true;
 
-        // With any filter other than None or DynamicCross, the option is hidden whatever the
+        // With any filter other than NotFiltered or DynamicCross, the option is hidden whatever the
         // visible flag says.
-        return bVisible && (m_eFilterType == FilteringTypes.None); 
+        return bVisible && (m_eFilterType == FilteringTypes.NotFiltered); 
       }
       set { bVisible = value;}
     }

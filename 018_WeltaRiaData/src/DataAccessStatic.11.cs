@@ -191,7 +191,7 @@ namespace WeltaRia.Data
 			// reused for every node.
 			bool checkProductGroupDates = appConfig != null && appConfig.UseProductGroupDates 
 				&& LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(
-					LinkedObjectsForProductGroupsFlags.ProductTree, usedProductGroupObjectFilterTypes);
+					LinkedObjectsForProductGroupsFlags.TreeNode, usedProductGroupObjectFilterTypes);
 			ProductGroupKey productGroupKey = checkProductGroupDates ? new ProductGroupKey() : null;
 			var filtered = new List<CachedTreeNode>();
 			foreach (var node in unfiltered)
@@ -216,11 +216,11 @@ namespace WeltaRia.Data
 					continue;
 				if (checkProductGroupDates)
 				{
-					productGroupKey.SetData(LinkedObjectsForProductGroups.ProductTreeNode, node.TreeID);
-					// Anything other than Display hides the node, including inactive-until-date
+					productGroupKey.SetData(LinkedObjectsForProductGroups.TreeNode, node.TreeID);
+					// Anything other than NotFiltered hides the node, including inactive-until-date
 					// results.
 					if (productGroupHelper.GetObjectFilterType(productGroups, productGroupKey, 
-						client.ClientID, businessSegmentCode, null) != FilteringTypes.Display)
+						client.ClientID, businessSegmentCode, null) != FilteringTypes.NotFiltered)
 					continue;
 				}
 				filtered.Add(node);
@@ -529,9 +529,9 @@ namespace WeltaRia.Data
             Dictionary<int, FilteringTypes> decisions = new Dictionary<int, FilteringTypes>();
 
             ProductGroupKey dataLine = new ProductGroupKey();
-            FilteringTypes result = FilteringTypes.Display;
-            bool checkDefaultProductFilters = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.CentralizedProductFilteringCatelogConfiguratorApp, cpfRuleSets.UsedFilterTypes);
-            bool checkWindowSetSeriesFilters = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.ProductTreeSeries, cpfRuleSets.UsedFilterTypes);
+            FilteringTypes result = FilteringTypes.NotFiltered;
+            bool checkDefaultProductFilters = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Series, cpfRuleSets.UsedFilterTypes);
+            bool checkWindowSetSeriesFilters = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowSet, cpfRuleSets.UsedFilterTypes);
 
 
             if (checkDefaultProductFilters || checkWindowSetSeriesFilters)
@@ -568,9 +568,9 @@ namespace WeltaRia.Data
 					var seriesIDs = uniqueSeries.Select(windowSetSeries => new { seriesID = windowSetSeries.SeriesID });
                     foreach (var oSeriesNode in seriesIDs)
                     {
-                        dataLine.SetData(LinkedObjectsForProductGroups.CentralizedProductFilteringCatelogConfiguratorApp, null, null, oSeriesNode.seriesID, null);
+                        dataLine.SetData(LinkedObjectsForProductGroups.Series, null, null, oSeriesNode.seriesID, null);
                         result = cpfRuleSets.DetermineObjectRuleFilterType(dataLine);
-                        if (result == FilteringTypes.Exclude || result == FilteringTypes.InactiveUntilDate)
+                        if (result == FilteringTypes.RemovedByCentralizedProductRules || result == FilteringTypes.InactiveUntilDate)
                         {
                             foreach (int windowSetID in allSeriesWindowSets.Where(oItem => oItem.SeriesID == oSeriesNode.seriesID)
                                                             .Select(oItem => oItem.WindowSetID))
@@ -591,12 +591,12 @@ namespace WeltaRia.Data
                 {
                     foreach (WindowSetSeries windowSetItem in allSeriesWindowSets)
                     {
-                        dataLine.SetData(LinkedObjectsForProductGroups.ProductTreeSeries, null, null, windowSetItem.SeriesID, windowSetItem.WindowSetID);
+                        dataLine.SetData(LinkedObjectsForProductGroups.WindowSet, null, null, windowSetItem.SeriesID, windowSetItem.WindowSetID);
                         result = cpfRuleSets.DetermineObjectRuleFilterType(dataLine);
-                        if (result == FilteringTypes.Exclude || result == FilteringTypes.InactiveUntilDate)
+                        if (result == FilteringTypes.RemovedByCentralizedProductRules || result == FilteringTypes.InactiveUntilDate)
                         {
                             // Any decision already made for this window set at series level is
-                            // kept. A window set-level Exclude cannot overwrite an
+                            // kept. A window set-level RemovedByCentralizedProductRules cannot overwrite an
                             // InactiveUntilDate that came from its series, or the reverse.
                             if (!decisions.ContainsKey(windowSetItem.WindowSetID))
                                 decisions.Add(windowSetItem.WindowSetID, result);

@@ -179,7 +179,7 @@ namespace WeltaRia.Data
 
             bool useProductGroupDates = false;
             if ((appConfig != null && appConfig.UseProductGroupDates &&
-                LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Windowsets, usedProductGroupObjectFilterTypes)))
+                LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowSet, usedProductGroupObjectFilterTypes)))
             {
                 useProductGroupDates = true;
             }
@@ -222,17 +222,17 @@ namespace WeltaRia.Data
                     {
                         key2 = new ProductGroupKey();
                     }
-                    key2.SetData(LinkedObjectsForProductGroups.Windowsets, imageUncached.WindowSetID);
+                    key2.SetData(LinkedObjectsForProductGroups.WindowSet, imageUncached.WindowSetID);
                 }
 
                 if (filteredWindowsCache.Contains(imageUncached.WindowSetID))
                     continue;
 
-                // Any filter type other than None drops the window set from the result.
+                // Any filter type other than NotFiltered drops the window set from the result.
                 // AddWindowSets later asks for the filter type again, but it only sees window sets
                 // that already passed this check.
                 if (useProductGroupDates && productGroupHelper.GetObjectFilterType(productGroups, key2, client.ClientID, businessSegmentCode, null) !=
-                    FilteringTypes.None)
+                    FilteringTypes.NotFiltered)
                     continue;
 
                 var image = new WindowSetImages();
@@ -425,7 +425,7 @@ namespace WeltaRia.Data
 
             bool useProductGroupDates = false;
             if ((appConfig != null && appConfig.UseProductGroupDates &&
-                LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Windowsets, usedProductGroupObjectFilterTypes)))
+                LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowSet, usedProductGroupObjectFilterTypes)))
             {
                 useProductGroupDates = true;
             }
@@ -444,7 +444,7 @@ namespace WeltaRia.Data
                     {
                         key = new ProductGroupKey();
                     }
-                    key.SetData(LinkedObjectsForProductGroups.Windowsets, windowSetImage.WindowSetID);
+                    key.SetData(LinkedObjectsForProductGroups.WindowSet, windowSetImage.WindowSetID);
                     // The tree node is passed in here, so the helper can set its
                     // ActiveProductGroup. The non-date branch clears it explicitly instead.
                     objFilter = productGroupHelper.GetObjectFilterType(productGroups,
@@ -454,7 +454,7 @@ namespace WeltaRia.Data
                 else
                 {
                     tree.ActiveProductGroup = null;
-                    objFilter = FilteringTypes.None;
+                    objFilter = FilteringTypes.NotFiltered;
                 }
                 tree.FilterType = objFilter;
                 parent.Children.Add(tree);

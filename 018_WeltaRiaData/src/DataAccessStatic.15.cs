@@ -405,31 +405,31 @@ namespace WeltaRia.Data
             //Determine if grille app 
             if (IsGrilleApp)
             {
-                appGrillePatternFlags = LinkedObjectsForProductGroupsFlags.AppGrillePatternCommonItemTypeQuestion;
-                appTemplateFlags = LinkedObjectsForProductGroupsFlags.CommonItemTypeQuestion;
-                appWindowSetFlags = LinkedObjectsForProductGroupsFlags.AppWindowSetCommonItemTypeQuestion;
-                appCarModelFlags = LinkedObjectsForProductGroupsFlags.CarModelAppGrillePatternCommonItemTypeQuestion;
+                appGrillePatternFlags = LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoGAtoGAQuestion;
+                appTemplateFlags = LinkedObjectsForProductGroupsFlags.GrilleAppQuestion;
+                appWindowSetFlags = LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoGAtoGAQuestiontoGAAnswer;
+                appCarModelFlags = LinkedObjectsForProductGroupsFlags.GrilleAppAnswer;
 
-                appRuleKeyForAppGrillePattern = LinkedObjectsForProductGroups.GrilleGrillePatternCommonItemTypeQ;
+                appRuleKeyForAppGrillePattern = LinkedObjectsForProductGroups.WSIDtoWIDtoGAtoGAQuestion;
 
-                appRuleKeyForAppTemplate = LinkedObjectsForProductGroups.UnBorderedTemplateQ;
+                appRuleKeyForAppTemplate = LinkedObjectsForProductGroups.GrilleAppQuestion;
 
-                appRuleKeyForGrilleWindowSet = LinkedObjectsForProductGroups.TemplateWindowSetCommonItemTypeQ;
-                appRuleKeyForGrilleCarModel = LinkedObjectsForProductGroups.CarModelAppGrillePatternCommonItemTypeQ;
+                appRuleKeyForGrilleWindowSet = LinkedObjectsForProductGroups.WSIDtoWIDtoGAtoGAQuestiontoGAAnswer;
+                appRuleKeyForGrilleCarModel = LinkedObjectsForProductGroups.GrilleAppAnswer;
             }
             else//Dealer app
             {
-                appGrillePatternFlags = LinkedObjectsForProductGroupsFlags.BorderedAppGrillePatternCommonItemTypeQuestion;
-                appTemplateFlags = LinkedObjectsForProductGroupsFlags.BorderedCommonItemTypeQuestion;
-                appWindowSetFlags = LinkedObjectsForProductGroupsFlags.BorderedAppWindowSetCommonItemTypeQuestion;
-                appCarModelFlags = LinkedObjectsForProductGroupsFlags.BorderedCarModelAppGrillePatternCommonItemTypeQuestion;
+                appGrillePatternFlags = LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoGPtoGPQuestion;
+                appTemplateFlags = LinkedObjectsForProductGroupsFlags.GrillePatternQuestion;
+                appWindowSetFlags = LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoGPtoGPQuestiontoGPAnswer;
+                appCarModelFlags = LinkedObjectsForProductGroupsFlags.GrillePatternAnswer;
 
-                appRuleKeyForAppGrillePattern = LinkedObjectsForProductGroups.DealerGrillePatternCommonItemTypeQ;
+                appRuleKeyForAppGrillePattern = LinkedObjectsForProductGroups.WSIDtoWIDtoGPtoGPQuestion;
 
-                appRuleKeyForAppTemplate = LinkedObjectsForProductGroups.BorderedTemplateQ;
+                appRuleKeyForAppTemplate = LinkedObjectsForProductGroups.GrillePatternQuestion;
 
-                appRuleKeyForGrilleWindowSet = LinkedObjectsForProductGroups.BorderedTemplateWindowSetCommonItemTypeQ;
-                appRuleKeyForGrilleCarModel = LinkedObjectsForProductGroups.BorderedCarModelAppGrillePatternCommonItemTypeQ;
+                appRuleKeyForGrilleWindowSet = LinkedObjectsForProductGroups.WSIDtoWIDtoGPtoGPQuestiontoGPAnswer;
+                appRuleKeyForGrilleCarModel = LinkedObjectsForProductGroups.GrillePatternAnswer;
             }
 
 
@@ -459,10 +459,10 @@ namespace WeltaRia.Data
             CentralizedProductFilterRuleSet cpfRuleSet = DataAccess.CPFRs;
             bool bCPFApplyForTID =  //Is there a cpfRuleSet? And does it have an unborderedRule?
                 cpfRuleSet != null && cpfRuleSet.Count > 0 &&
-                LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.UnBorderedTemplateQuestion, cpfRuleSet.UsedFilterTypes);
+                LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrilleAppQuestion, cpfRuleSet.UsedFilterTypes);
             bool bCPFApplyForTIDAnswer =
                 cpfRuleSet != null && cpfRuleSet.Count > 0 &&
-                LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.UnBorderedTemplateQuestionAnswer, cpfRuleSet.UsedFilterTypes);
+                LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrilleAppQuestionToAnswer, cpfRuleSet.UsedFilterTypes);
 
             //Found in OrderOptions.LoadOptions.
             if (bCPFApplyForTID || bCPFApplyForTIDAnswer)
@@ -477,7 +477,7 @@ namespace WeltaRia.Data
             // result must be read before the next SetData.
             foreach (Question OneQuestion in questions)
             {
-                FilteringTypes ftResult = FilteringTypes.None;
+                FilteringTypes ftResult = FilteringTypes.NotFiltered;
                 // ActiveProductGroup is reset first so a value from an earlier load does not
                 // survive when no lookup runs.
                 OneQuestion.ActiveProductGroup = null;
@@ -494,16 +494,16 @@ namespace WeltaRia.Data
                 //not require another SelectAllQuestionCommonItems call, per the
                 //assumption the PG group contains both the item-level associations and
                 //the combination level ones that liken the items on the combination level.
-                if (bFilterTypeRetrivalForTID && ftResult == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.None)
+                if (bFilterTypeRetrivalForTID && ftResult == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotFiltered)
                 {
                     oProductGroupKey.SetData(appRuleKeyForAppTemplate, OneQuestion.QuestionID);
                     ftResult = GetObjectFilterType(DataAccess, oProductGroupKey, OneQuestion);
                 }
                 // In the grille app, a CPF rule replaces any earlier result whenever the grille
-                // filter type is None or ManualSelection, even if a product group matched.
-                if (IsGrilleApp && (GrilleFilterType == FilteringTypes.None || GrilleFilterType == FilteringTypes.ManualSelection) && bCPFApplyForTID)
+                // filter type is NotFiltered or ShowedByCentralizedProductRules, even if a product group matched.
+                if (IsGrilleApp && (GrilleFilterType == FilteringTypes.NotFiltered || GrilleFilterType == FilteringTypes.ShowedByCentralizedProductRules) && bCPFApplyForTID)
                 {
-                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.UnBorderedTemplateQ,new Guid?( OneQuestion.QuestionID), null, null, null);
+                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleAppQuestion,new Guid?( OneQuestion.QuestionID), null, null, null);
                     ftResult = cpfRuleSet.DetermineObjectRuleFilterType(oProductGroupKey);
                 }
 
@@ -512,9 +512,9 @@ namespace WeltaRia.Data
                 OneQuestion.FilterType = ftResult;
                 foreach (Answer OneAnswer in (IEnumerable)OneQuestion.Answers)
                 {
-                    // Each answer starts from None, so results never carry over from the question
+                    // Each answer starts from NotFiltered, so results never carry over from the question
                     // or from a previous answer.
-                    ftResult = FilteringTypes.None;
+                    ftResult = FilteringTypes.NotFiltered;
                     OneAnswer.ActiveProductGroup = null;
                     if (bFilterTypeRetrivalForWindowSetQuestions)
                     {
@@ -522,16 +522,16 @@ namespace WeltaRia.Data
                         ftResult = GetObjectFilterType(DataAccess, oProductGroupKey, OneAnswer);
                     }
                     // The car-model lookup is only a fallback for answers the window-set lookup
-                    // left at None.
-                    if (bFilterTypeRetrivalForcarModelAppGrillePatternCommonItemTypeQuestion && ftResult == FilteringTypes.None)
+                    // left at NotFiltered.
+                    if (bFilterTypeRetrivalForcarModelAppGrillePatternCommonItemTypeQuestion && ftResult == FilteringTypes.NotFiltered)
                     {
                         oProductGroupKey.SetData(appRuleKeyForGrilleCarModel, OneAnswer.ID);
                         ftResult = GetObjectFilterType(DataAccess, oProductGroupKey, OneAnswer);
                     }
-                    if (IsGrilleApp && (OneQuestion.FilterType == FilteringTypes.None || OneQuestion.FilterType == FilteringTypes.ManualSelection)
+                    if (IsGrilleApp && (OneQuestion.FilterType == FilteringTypes.NotFiltered || OneQuestion.FilterType == FilteringTypes.ShowedByCentralizedProductRules)
                         && bCPFApplyForTIDAnswer)
                     {
-                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.UnBorderedTemplateQA, new Guid?(OneQuestion.QuestionID), new Guid?(OneAnswer.ID), null, null);
+                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleAppQuestionToAnswer, new Guid?(OneQuestion.QuestionID), new Guid?(OneAnswer.ID), null, null);
                         ftResult = cpfRuleSet.DetermineObjectRuleFilterType(oProductGroupKey);
                     }
 

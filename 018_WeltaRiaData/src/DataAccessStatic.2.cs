@@ -28,14 +28,14 @@ namespace WeltaRia.Data
             bool bUseCPFObjectConstraint;
             bool bUseCPFAnswerConstraint;
             // See if we're running full filtering on answers and/or questions for the dataset
-            bUseWrapQuestionProductGroupsPlus = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WrapQuestionPlus, UsedProductGroupObjectFilterTypes);
-            bUseQuestionProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WrapQuestion, UsedProductGroupObjectFilterTypes);
-            bUseWrapAnswerProductGroupsPlus = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WrapAnswerPlus, UsedProductGroupObjectFilterTypes);
-            bUseWrapAnswerProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WrapAnswer, UsedProductGroupObjectFilterTypes);
+            bUseWrapQuestionProductGroupsPlus = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoWrappingtoWrapQ, UsedProductGroupObjectFilterTypes);
+            bUseQuestionProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WrappingQuestion, UsedProductGroupObjectFilterTypes);
+            bUseWrapAnswerProductGroupsPlus = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoWrappingtoWrapQtoWrapA, UsedProductGroupObjectFilterTypes);
+            bUseWrapAnswerProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WrappingAnswer, UsedProductGroupObjectFilterTypes);
             // Both CPF flags require a non-null, non-empty rule set, so later calls on cpfRuleSets
             // never run against null.
-            bUseCPFObjectConstraint = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WrapQuestion, cpfRuleSets.UsedFilterTypes);
-            bUseCPFAnswerConstraint = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WrapAnswerAnswerPlus, cpfRuleSets.UsedFilterTypes);
+            bUseCPFObjectConstraint = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WrappingQuestion, cpfRuleSets.UsedFilterTypes);
+            bUseCPFAnswerConstraint = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WrappingQuestionToAnswer, cpfRuleSets.UsedFilterTypes);
             // The key object is created only when some filtering is active. Every later SetData
             // call sits behind a flag that implies one of these three conditions, so
             // oProductGroupKey is never used while null.
@@ -48,61 +48,61 @@ namespace WeltaRia.Data
                     cpfRuleSets.BuildFilterRulesHashTable();
                 }
             }
-            // Each question starts at FilteringTypes.All and is narrowed in order: the
+            // Each question starts at FilteringTypes.NotFiltered and is narrowed in order: the
             // window-set/window/wrap-specific key, then the question-only key, then CPF. The
-            // question-only lookup runs only while the result is still All, so a specific-key
+            // question-only lookup runs only while the result is still NotFiltered, so a specific-key
             // match takes precedence over it.
             foreach (QuestionGroup qgLoopvar2 in wrapping.QuestionGroups)
             {
                 foreach (Question questLoopvar2 in qgLoopvar2.Questions)
                 {
-                    oFilterType = FilteringTypes.All;
+                    oFilterType = FilteringTypes.NotFiltered;
                     questLoopvar2.ActiveProductGroup = null;
                     // First look to see if we need ProductGroups for any wrap/question combos
                     if (bUseWrapQuestionProductGroupsPlus)
                     {
-                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.WrapQuestionPlus, WindowSetID, WindowID, wrapping.WrapID, questLoopvar2.QuestionID);
+                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.WSIDtoWIDtoWrappingtoWrapQ, WindowSetID, WindowID, wrapping.WrapID, questLoopvar2.QuestionID);
                         oFilterType = ProductGroupHelper.GetObjectFilterType(ProductGroups, oProductGroupKey, ClientID, BizSegmentCode, questLoopvar2);
                     }
                     // now do questions
-                    if (bUseQuestionProductGroups && oFilterType == FilteringTypes.All)
+                    if (bUseQuestionProductGroups && oFilterType == FilteringTypes.NotFiltered)
                     {
-                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.WrapQuestion, questLoopvar2.QuestionID);
+                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.WrappingQuestion, questLoopvar2.QuestionID);
                         oFilterType = ProductGroupHelper.GetObjectFilterType(ProductGroups, oProductGroupKey, ClientID, BizSegmentCode, questLoopvar2);
                     }
                     // Now do CPF, if needed
                     if (bUseCPFObjectConstraint)
                     {
                         // The CPF result replaces any product-group result outright, not only when
-                        // it is still All. Moving this block above the product-group lookups would
+                        // it is still NotFiltered. Moving this block above the product-group lookups would
                         // let them override central filtering.
-                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.WrapQuestion, questLoopvar2.QuestionID, null, null, null);
+                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.WrappingQuestion, questLoopvar2.QuestionID, null, null, null);
                         oFilterType = cpfRuleSets.DetermineObjectRuleFilterType(oProductGroupKey);
                     }
                     // set productgroup flag
                     questLoopvar2.FilterType = oFilterType;
                     foreach (Answer ansLoopvar2 in questLoopvar2.Answers)
                     {
-                        oFilterType = FilteringTypes.All;
+                        oFilterType = FilteringTypes.NotFiltered;
                         ansLoopvar2.ActiveProductGroup = null;
                         // First look to see if we need ProductGroups for any wrap/question/answer combos
                         if (bUseWrapAnswerProductGroupsPlus)
                         {
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.WrapAnswerPlus, WindowSetID, WindowID, wrapping.WrapID, questLoopvar2.QuestionID, ansLoopvar2.ID);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.WSIDtoWIDtoWrappingtoWrapQtoWrapA, WindowSetID, WindowID, wrapping.WrapID, questLoopvar2.QuestionID, ansLoopvar2.ID);
                             oFilterType = ProductGroupHelper.GetObjectFilterType(ProductGroups, oProductGroupKey, ClientID, BizSegmentCode, ansLoopvar2);
                         }
                         // now do answers
-                        if (bUseWrapAnswerProductGroups && oFilterType == FilteringTypes.All)
+                        if (bUseWrapAnswerProductGroups && oFilterType == FilteringTypes.NotFiltered)
                         {
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.WrapAnswer, ansLoopvar2.ID);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.WrappingAnswer, ansLoopvar2.ID);
                             oFilterType = ProductGroupHelper.GetObjectFilterType(ProductGroups, oProductGroupKey, ClientID, BizSegmentCode, ansLoopvar2);
                         }
                         // now do CPF.  checking the parent object has an exclude type to avoid counting for child questions which are blocked.
-                        if ((questLoopvar2.FilterType == FilteringTypes.All || questLoopvar2.FilterType == FilteringTypes.HeaderOnly) && bUseCPFAnswerConstraint)
+                        if ((questLoopvar2.FilterType == FilteringTypes.NotFiltered || questLoopvar2.FilterType == FilteringTypes.ShowedByCentralizedProductRules) && bUseCPFAnswerConstraint)
                         {
                             // The CPF answer key carries both the question ID and the answer ID,
                             // while the product-group answer key above carries only the answer ID.
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.WrapAnswerAnswerPlus, questLoopvar2.QuestionID, ansLoopvar2.ID, null, null);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.WrappingQuestionToAnswer, questLoopvar2.QuestionID, ansLoopvar2.ID, null, null);
                             oFilterType = cpfRuleSets.DetermineObjectRuleFilterType(oProductGroupKey);
                         }
                         // set productgroup flag
@@ -143,28 +143,28 @@ namespace WeltaRia.Data
             bool bUseCPFGrillePatternAnswerConstraintPlus;
             CentralizedProductFilterRuleSet CPFRs = DataAccess.CPFRs;
             // See if we're running full filtering on Dimensions, Answers and/or Questions.
-            bUseDimensionProductGroupsPlus = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowDimensionPlus, DataAccess.UsedProductGroupObjectFilterTypes);
+            bUseDimensionProductGroupsPlus = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoWDim, DataAccess.UsedProductGroupObjectFilterTypes);
             bUseDimensionProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Dimension, DataAccess.UsedProductGroupObjectFilterTypes);
-            bUseAnswerProductGroupsPlus = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowDimAnswerPlus, DataAccess.UsedProductGroupObjectFilterTypes);
-            bUseAnswerProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.DimAnswer, DataAccess.UsedProductGroupObjectFilterTypes);
-            bUseQuestionProductGroupsPlus = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowQuestionPlus, DataAccess.UsedProductGroupObjectFilterTypes);
+            bUseAnswerProductGroupsPlus = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoWDimtoWDimA, DataAccess.UsedProductGroupObjectFilterTypes);
+            bUseAnswerProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowDimensionAnswer, DataAccess.UsedProductGroupObjectFilterTypes);
+            bUseQuestionProductGroupsPlus = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoQ, DataAccess.UsedProductGroupObjectFilterTypes);
             bUseQuestionProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Question, DataAccess.UsedProductGroupObjectFilterTypes);
-            bUseQuestionAnswerProductGroupsPlus = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowAnswerPlus, DataAccess.UsedProductGroupObjectFilterTypes);
+            bUseQuestionAnswerProductGroupsPlus = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoQtoA, DataAccess.UsedProductGroupObjectFilterTypes);
             bUseQuestionAnswerProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Answer, DataAccess.UsedProductGroupObjectFilterTypes);
             // See if we're running full filtering on Grilles and/or GrillePatterns
-            bUseGrilleProductGroupsPlus = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowGrillePlus, DataAccess.UsedProductGroupObjectFilterTypes);
-            bUseGrilleProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Grille, DataAccess.UsedProductGroupObjectFilterTypes);
-            bUseGrillePatternProductGroupsPlus = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowGrillePatternPlus, DataAccess.UsedProductGroupObjectFilterTypes);
+            bUseGrilleProductGroupsPlus = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoGA, DataAccess.UsedProductGroupObjectFilterTypes);
+            bUseGrilleProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrilleApp, DataAccess.UsedProductGroupObjectFilterTypes);
+            bUseGrillePatternProductGroupsPlus = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoGP, DataAccess.UsedProductGroupObjectFilterTypes);
             bUseGrillePatternProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrillePattern, DataAccess.UsedProductGroupObjectFilterTypes);
             // see if cpf is used, and see if we're filtering on any of those same properties
-            bUseCPFAnswerConstraintPlus = CPFRs != null && CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowAnswerAnswerPlus, CPFRs.UsedFilterTypes);
+            bUseCPFAnswerConstraintPlus = CPFRs != null && CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.QuestionToAnswer, CPFRs.UsedFilterTypes);
             bUseCPFQuestionConstraint = CPFRs != null && CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Question, CPFRs.UsedFilterTypes);
             bUseCPFObjectConstraint = CPFRs != null && CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Dimension, CPFRs.UsedFilterTypes);
-            bUseCPFAnswerConstraint = CPFRs != null && CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.DimAnswer, CPFRs.UsedFilterTypes);
-            bUseCPFObjectConstraintPlus = CPFRs != null && CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowWindowsetLinkPlusQuestionPlusLevelRulePlus, CPFRs.UsedFilterTypes);
-            bUseCPFGrilleAnswerConstraintPlus = CPFRs != null && CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowGrilleAnswerAnswerPlus, CPFRs.UsedFilterTypes);
-            bUseCPFGrillePatternConstraint = CPFRs != null && CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrillePatternLevelRule, CPFRs.UsedFilterTypes);
-            bUseCPFGrillePatternAnswerConstraintPlus = CPFRs != null && CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowGrillePatternAnswerAnswerPlus, CPFRs.UsedFilterTypes);
+            bUseCPFAnswerConstraint = CPFRs != null && CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowDimensionAnswer, CPFRs.UsedFilterTypes);
+            bUseCPFObjectConstraintPlus = CPFRs != null && CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrilleApp, CPFRs.UsedFilterTypes);
+            bUseCPFGrilleAnswerConstraintPlus = CPFRs != null && CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrilleAppAnswer, CPFRs.UsedFilterTypes);
+            bUseCPFGrillePatternConstraint = CPFRs != null && CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrillePattern, CPFRs.UsedFilterTypes);
+            bUseCPFGrillePatternAnswerConstraintPlus = CPFRs != null && CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrillePatternAnswer, CPFRs.UsedFilterTypes);
             bUseCPF = bUseCPFAnswerConstraintPlus || bUseCPFQuestionConstraint || bUseCPFObjectConstraint || bUseCPFAnswerConstraint || bUseCPFObjectConstraintPlus || bUseCPFGrilleAnswerConstraintPlus || bUseCPFGrillePatternConstraint || bUseCPFGrillePatternAnswerConstraintPlus;
             bool anyAnswerForDimension = true;
             if (bUseCPF)
@@ -174,14 +174,14 @@ namespace WeltaRia.Data
             }
             foreach (Dimension dimLoopvar in window.Dimensions)
             {
-                oFilterType = FilteringTypes.All;
+                oFilterType = FilteringTypes.NotFiltered;
                 dimLoopvar.ActiveProductGroup = null;
                 if (bUseDimensionProductGroupsPlus)
                 {
-                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.WindowDimensionPlus, WSID, window.WID, dimLoopvar.DimensionID);
+                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.WSIDtoWIDtoWDim, WSID, window.WID, dimLoopvar.DimensionID);
                     oFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, dimLoopvar);
                 }
-                if (bUseDimensionProductGroups && oFilterType == FilteringTypes.All)
+                if (bUseDimensionProductGroups && oFilterType == FilteringTypes.NotFiltered)
                 {
                     oProductGroupKey.SetData(LinkedObjectsForProductGroups.Dimension, dimLoopvar.DimensionID);
                     oFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, dimLoopvar);
@@ -194,27 +194,27 @@ namespace WeltaRia.Data
                 dimLoopvar.FilterType = oFilterType;
                 foreach (Answer ansLoopvar in dimLoopvar.Answers)
                 {
-                    oFilterType = FilteringTypes.All;
+                    oFilterType = FilteringTypes.NotFiltered;
                     ansLoopvar.ActiveProductGroup = null;
                     if (bUseAnswerProductGroupsPlus)
                     {
-                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.WindowDimAnswerPlus, WSID, window.WID, dimLoopvar.DimensionID, ansLoopvar.ID);
+                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.WSIDtoWIDtoWDimtoWDimA, WSID, window.WID, dimLoopvar.DimensionID, ansLoopvar.ID);
                         oFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, ansLoopvar);
                     }
-                    if (bUseAnswerProductGroups && oFilterType == FilteringTypes.All)
+                    if (bUseAnswerProductGroups && oFilterType == FilteringTypes.NotFiltered)
                     {
-                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.DimAnswer, ansLoopvar.ID);
+                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.WindowDimensionAnswer, ansLoopvar.ID);
                         oFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, ansLoopvar);
                     }
                     // The dimension's own stored result decides whether CPF answer rules apply.
-                    // Answers of a dimension that is filtered to anything other than All or
-                    // HeaderOnly keep their product-group result.
-                    anyAnswerForDimension = (dimLoopvar.FilterType == FilteringTypes.All || dimLoopvar.FilterType == FilteringTypes.HeaderOnly);
+                    // Answers of a dimension that is filtered to anything other than NotFiltered or
+                    // ShowedByCentralizedProductRules keep their product-group result.
+                    anyAnswerForDimension = (dimLoopvar.FilterType == FilteringTypes.NotFiltered || dimLoopvar.FilterType == FilteringTypes.ShowedByCentralizedProductRules);
                     // The non-short-circuit & is used here, but both operands are plain bools, so
                     // the outcome is the same as with &&.
                     if (bUseCPFAnswerConstraint & anyAnswerForDimension)
                     {
-                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.DimAnswer, dimLoopvar.DimensionID, ansLoopvar.ID, null, null);
+                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.WindowDimensionAnswer, dimLoopvar.DimensionID, ansLoopvar.ID, null, null);
                         oFilterType = CPFRs.DetermineObjectRuleFilterType(oProductGroupKey);
                     }
                     ansLoopvar.FilterType = oFilterType;
@@ -224,14 +224,14 @@ namespace WeltaRia.Data
             {
                 foreach (Question questLoopvar in qgLoopvar.Questions)
                 {
-                    oFilterType = FilteringTypes.All;
+                    oFilterType = FilteringTypes.NotFiltered;
                     questLoopvar.ActiveProductGroup = null;
                     if (bUseQuestionProductGroupsPlus)
                     {
-                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.WindowQuestionPlus, WSID, window.WID, questLoopvar.QuestionID);
+                        oProductGroupKey.SetData(LinkedObjectsForProductGroups.WSIDtoWIDtoQ, WSID, window.WID, questLoopvar.QuestionID);
                         oFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, questLoopvar);
                     }
-                    if (bUseQuestionProductGroups && oFilterType == FilteringTypes.All)
+                    if (bUseQuestionProductGroups && oFilterType == FilteringTypes.NotFiltered)
                     {
                         oProductGroupKey.SetData(LinkedObjectsForProductGroups.Question, questLoopvar.QuestionID);
                         oFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, questLoopvar);
@@ -247,24 +247,24 @@ namespace WeltaRia.Data
                     questLoopvar.FilterType = oFilterType;
                     foreach (Answer ansLoopvar in questLoopvar.Answers)
                     {
-                        oFilterType = FilteringTypes.All;
+                        oFilterType = FilteringTypes.NotFiltered;
                         ansLoopvar.ActiveProductGroup = null;
                         if (bUseQuestionAnswerProductGroupsPlus)
                         {
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.WindowAnswerPlus, WSID, window.WID, questLoopvar.QuestionID, ansLoopvar.ID);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.WSIDtoWIDtoQtoA, WSID, window.WID, questLoopvar.QuestionID, ansLoopvar.ID);
                             oFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, ansLoopvar);
                         }
-                        if (bUseQuestionAnswerProductGroups && oFilterType == FilteringTypes.All)
+                        if (bUseQuestionAnswerProductGroups && oFilterType == FilteringTypes.NotFiltered)
                         {
                             oProductGroupKey.SetData(LinkedObjectsForProductGroups.Answer, ansLoopvar.ID);
                             oFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, ansLoopvar);
                         }
                         // This reuses the dimension flag variable. It now gates on the parent
                         // question's FilterType rather than a dimension's.
-                        anyAnswerForDimension = (questLoopvar.FilterType == FilteringTypes.All || questLoopvar.FilterType == FilteringTypes.HeaderOnly);
+                        anyAnswerForDimension = (questLoopvar.FilterType == FilteringTypes.NotFiltered || questLoopvar.FilterType == FilteringTypes.ShowedByCentralizedProductRules);
                         if (bUseCPFAnswerConstraintPlus & anyAnswerForDimension)
                         {
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.WindowAnswerAnswerPlus, questLoopvar.QuestionID, ansLoopvar.ID, null, null);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.QuestionToAnswer, questLoopvar.QuestionID, ansLoopvar.ID, null, null);
                             oFilterType = CPFRs.DetermineObjectRuleFilterType(oProductGroupKey);
                         }
                         ansLoopvar.FilterType = oFilterType;
@@ -273,30 +273,30 @@ namespace WeltaRia.Data
             }
             foreach (AGrilleApp grilLoopvar in window.AllGrilleApps)
             {
-                oFilterType = FilteringTypes.All;
+                oFilterType = FilteringTypes.NotFiltered;
                 grilLoopvar.ActiveProductGroup = null;
                 if (bUseGrilleProductGroupsPlus)
                 {
-                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.WindowGrillePlus, WSID, window.WID, grilLoopvar.GAI);
+                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.WSIDtoWIDtoGA, WSID, window.WID, grilLoopvar.GAI);
                     oFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, grilLoopvar);
                 }
-                if (bUseGrilleProductGroups && oFilterType == FilteringTypes.All)
+                if (bUseGrilleProductGroups && oFilterType == FilteringTypes.NotFiltered)
                 {
-                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.Grille, grilLoopvar.GAI);
+                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleApp, grilLoopvar.GAI);
                     oFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, grilLoopvar);
                 }
                 // The CPF object key here carries no IDs at all, so every grille app in the window
                 // gets the same result from this step.
                 if (bUseCPFObjectConstraintPlus)
                 {
-                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.WindowWindowsetLinkPlusQuestionPlusLevelRulePlus, null, null, null, null);
+                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleApp, null, null, null, null);
                     oFilterType = CPFRs.DetermineObjectRuleFilterType(oProductGroupKey);
                 }
                 // The answer-level CPF check runs only if the grille is still visible after the
                 // earlier steps. A grille already excluded keeps that exclusion.
-                if ((oFilterType == FilteringTypes.All || oFilterType == FilteringTypes.HeaderOnly) && bUseCPFGrilleAnswerConstraintPlus)
+                if ((oFilterType == FilteringTypes.NotFiltered || oFilterType == FilteringTypes.ShowedByCentralizedProductRules) && bUseCPFGrilleAnswerConstraintPlus)
                 {
-                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.WindowGrilleAnswerAnswerPlus, null, null, null, grilLoopvar.GAI);
+                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleAppAnswer, null, null, null, grilLoopvar.GAI);
                     oFilterType = CPFRs.DetermineObjectRuleFilterType(oProductGroupKey);
                 }
                 grilLoopvar.FilterType = oFilterType;
@@ -306,35 +306,35 @@ namespace WeltaRia.Data
             }
             foreach (AGrillePattern grilLoopvar in window.AllGrillePatterns)
             {
-                oFilterType = FilteringTypes.All;
+                oFilterType = FilteringTypes.NotFiltered;
                 grilLoopvar.ActiveProductGroup = null;
                 if (bUseGrillePatternProductGroupsPlus)
                 {
-                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.WindowGrillePatternPlus, WSID, window.WID, grilLoopvar.GPI);
+                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.WSIDtoWIDtoGP, WSID, window.WID, grilLoopvar.GPI);
                     oFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, grilLoopvar);
                 }
-                if (bUseGrillePatternProductGroups && oFilterType == FilteringTypes.All)
+                if (bUseGrillePatternProductGroups && oFilterType == FilteringTypes.NotFiltered)
                 {
                     oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrillePattern, grilLoopvar.GPI);
                     oFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, grilLoopvar);
                 }
                 if (bUseCPFGrillePatternConstraint)
                 {
-                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrillePatternLevelRule, null, null, null, null);
+                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrillePattern, null, null, null, null);
                     oFilterType = CPFRs.DetermineObjectRuleFilterType(oProductGroupKey);
                 }
-                // As with grille apps, answer-level CPF runs only while the pattern is still All
-                // or HeaderOnly.
-                if ((oFilterType == FilteringTypes.All || oFilterType == FilteringTypes.HeaderOnly) && bUseCPFGrillePatternAnswerConstraintPlus)
+                // As with grille apps, answer-level CPF runs only while the pattern is still NotFiltered
+                // or ShowedByCentralizedProductRules.
+                if ((oFilterType == FilteringTypes.NotFiltered || oFilterType == FilteringTypes.ShowedByCentralizedProductRules) && bUseCPFGrillePatternAnswerConstraintPlus)
                 {
-                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.WindowGrillePatternAnswerAnswerPlus, null, null, null, grilLoopvar.GPI);
+                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrillePatternAnswer, null, null, null, grilLoopvar.GPI);
                     oFilterType = CPFRs.DetermineObjectRuleFilterType(oProductGroupKey);
                 }
                 grilLoopvar.FilterType = oFilterType;
-                // Grille patterns always pass All as the parent filter, unlike grille apps, which
+                // Grille patterns always pass NotFiltered as the parent filter, unlike grille apps, which
                 // pass their own FilterType. The boolean argument also differs between the two:
                 // true for grille apps, false here.
-                LoadGrilleQuestionProductGroups(grilLoopvar.Questions, window.WID, WSID, grilLoopvar.GPI, false, bUseProductGroups, oProductGroupKey, DataAccess, FilteringTypes.All);
+                LoadGrilleQuestionProductGroups(grilLoopvar.Questions, window.WID, WSID, grilLoopvar.GPI, false, bUseProductGroups, oProductGroupKey, DataAccess, FilteringTypes.NotFiltered);
             }
         }
 

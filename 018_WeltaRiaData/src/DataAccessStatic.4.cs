@@ -31,10 +31,10 @@ namespace WeltaRia.Data
             int intMullID;
             // Test to see if if any of the extensible mull object types are on.  We don't need to check product group usage
             // for any extensible mull object types that are off.
-            bool bUseMullProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Mull, UsedProductGroupObjectFilterTypes);
+            bool bUseMullProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullOption, UsedProductGroupObjectFilterTypes);
             // Each flag is true only when product groups are on and that object type is filtered.
             // Object types that are off skip the group lookups entirely.
-            bool bUseMullWindowSetProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullAndMullWindowSet, UsedProductGroupObjectFilterTypes);
+            bool bUseMullWindowSetProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowSetIDToMull, UsedProductGroupObjectFilterTypes);
             bool bUseMQProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullQuestion, UsedProductGroupObjectFilterTypes);
             bool bUseMAProductGroups = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullAnswer, UsedProductGroupObjectFilterTypes);
 
@@ -46,19 +46,19 @@ namespace WeltaRia.Data
             {
                 // Door and window products use separate rule types, and the orientation decides
                 // which pair is probed.
-                bUseMQOrientationCPFRules = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullQuestionDoor, cpfRuleSets.UsedFilterTypes);
-                bUseMQBasedCPFRules = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullQuestionBasedOnMull, cpfRuleSets.UsedFilterTypes);
+                bUseMQOrientationCPFRules = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullOptionH, cpfRuleSets.UsedFilterTypes);
+                bUseMQBasedCPFRules = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullOptionAnswerH, cpfRuleSets.UsedFilterTypes);
             }
             else
             {
-                bUseMQOrientationCPFRules = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullQuestionWindow, cpfRuleSets.UsedFilterTypes);
-                bUseMQBasedCPFRules = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullQuestionBasedOnMullWindow, cpfRuleSets.UsedFilterTypes);
+                bUseMQOrientationCPFRules = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullOptionV, cpfRuleSets.UsedFilterTypes);
+                bUseMQBasedCPFRules = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullOptionAnswerV, cpfRuleSets.UsedFilterTypes);
             }
 
 
             // These two checks do not depend on orientation.
             bool bUseMQCPFRules = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullQuestion, cpfRuleSets.UsedFilterTypes);
-            bool bUseMAOrientationCPFRules = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullQuestionAnswer, cpfRuleSets.UsedFilterTypes);
+            bool bUseMAOrientationCPFRules = cpfRuleSets != null && cpfRuleSets.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullQuestionToAnswer, cpfRuleSets.UsedFilterTypes);
 
 
             // The rule hash is built only when at least one central filtering check is on. Every
@@ -114,21 +114,21 @@ namespace WeltaRia.Data
 
                         oMullOption.Orientation = type;
 
-                        FilteringTypes FilterType = FilteringTypes.NotSet;
+                        FilteringTypes FilterType = FilteringTypes.NotFiltered;
                         // The product group helper is given the option itself, so
                         // ActiveProductGroup is cleared first. Otherwise an old value could remain
                         // when no group matches.
                         oMullOption.ActiveProductGroup = null;
                         if (bUseMullProductGroups)
                         {
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.Mull, oMullOption.MullID);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.MullOption, oMullOption.MullID);
                             FilterType = ProductGroupHelper.GetObjectFilterType(ProductGroupHashtable, oProductGroupKey, ClientID, BizSegmentCode, oMullOption);
                         }
                         // The mull and window set link is the fallback. It is consulted only when
-                        // the mull-only lookup left the option NotSet.
-                        if (bUseMullWindowSetProductGroups && FilterType == FilteringTypes.NotSet)
+                        // the mull-only lookup left the option NotFiltered.
+                        if (bUseMullWindowSetProductGroups && FilterType == FilteringTypes.NotFiltered)
                         {
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.MullAndMullWindowSet, WSID, oMullOption.MullID);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.WindowSetIDToMull, WSID, oMullOption.MullID);
                             FilterType = ProductGroupHelper.GetObjectFilterType(ProductGroupHashtable, oProductGroupKey, ClientID, BizSegmentCode, oMullOption);
                         }
 
@@ -137,24 +137,24 @@ namespace WeltaRia.Data
                         // result.
                         if (bUseMQOrientationCPFRules)
                         {
-                            LinkedObjectsForProductGroups objectType = (type == MullOrientations.Door) ? LinkedObjectsForProductGroups.CpfDoorMull : LinkedObjectsForProductGroups.CpfWindowMull;
+                            LinkedObjectsForProductGroups objectType = (type == MullOrientations.Door) ? LinkedObjectsForProductGroups.MullOptionH : LinkedObjectsForProductGroups.MullOptionV;
                             // One key object is shared by every lookup in this method. SetData
                             // must run before each lookup so a lookup never sees the previous
                             // object's values.
                             oProductGroupKey.SetData(objectType, null, null, null, null);
                             FilterType = cpfRuleSets.DetermineObjectRuleFilterType(oProductGroupKey);
                         }
-                        // The per-mull rule is checked only while the option is still NotSet or
-                        // Allow. A Deny from the orientation rule therefore stands.
-                        if ((FilterType == FilteringTypes.NotSet || FilterType == FilteringTypes.Allow) && bUseMQBasedCPFRules)
+                        // The per-mull rule is checked only while the option is still NotFiltered or
+                        // ShowedByCentralizedProductRules. A Deny from the orientation rule therefore stands.
+                        if ((FilterType == FilteringTypes.NotFiltered || FilterType == FilteringTypes.ShowedByCentralizedProductRules) && bUseMQBasedCPFRules)
                         {
                             LinkedObjectsForProductGroups objectType;
-                            objectType = (type == MullOrientations.Door) ? LinkedObjectsForProductGroups.CpfDoorMullQuestion : LinkedObjectsForProductGroups.CpfWindowMullQuestion;
+                            objectType = (type == MullOrientations.Door) ? LinkedObjectsForProductGroups.MullOptionAnswerH : LinkedObjectsForProductGroups.MullOptionAnswerV;
                             oProductGroupKey.SetData(objectType, null, null, null, oMullOption.MullID);
                             FilterType = cpfRuleSets.DetermineObjectRuleFilterType(oProductGroupKey);
                         }
-                        // NotSet means no filter applied, and the check at 125 treats it the same
-                        // as Allow.
+                        // NotFiltered means no filter applied, and the check at 125 treats it the same
+                        // as ShowedByCentralizedProductRules.
                         oMullOption.FilterType = FilterType;
 
 
@@ -293,7 +293,7 @@ namespace WeltaRia.Data
                             if (DatabaseSchemaVersion >= DBSchemaVersions.Version59_0 && oResults["AllowDrawingPreview"] != DBNull.Value)
                                 oMQ.AllowDrawingPreview = Convert.ToBoolean(oResults["AllowDrawingPreview"]);
 
-                            FilteringTypes FilterType = FilteringTypes.NotSet;
+                            FilteringTypes FilterType = FilteringTypes.NotFiltered;
                             oMQ.ActiveProductGroup = null;
                             if (bUseMQProductGroups)
                             {
@@ -451,7 +451,7 @@ namespace WeltaRia.Data
                                     if (oTest != DBNull.Value)
                                         oMA.CustomReportValue = Convert.ToString(oTest);
 
-                                    FilteringTypes FilterType = FilteringTypes.NotSet;
+                                    FilteringTypes FilterType = FilteringTypes.NotFiltered;
                                     oMA.ActiveProductGroup = null;
                                     if (bUseMAProductGroups)
                                     {
@@ -498,11 +498,11 @@ namespace WeltaRia.Data
                                 // Answer rules are applied only when the owning question is not
                                 // denied. The filter type is set on the clone that was just added,
                                 // which is found by its AnswerID.
-                                if ((dicQuestionInfo[intMullID][intQuestionID].FilterType == FilteringTypes.NotSet ||
-                                    dicQuestionInfo[intMullID][intQuestionID].FilterType == FilteringTypes.Allow) &&
+                                if ((dicQuestionInfo[intMullID][intQuestionID].FilterType == FilteringTypes.NotFiltered ||
+                                    dicQuestionInfo[intMullID][intQuestionID].FilterType == FilteringTypes.ShowedByCentralizedProductRules) &&
                                     bUseMAOrientationCPFRules)
                                 {
-                                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.CpfMullQuestionAnswer, null, null, intQuestionID, intAnswerID);
+                                    oProductGroupKey.SetData(LinkedObjectsForProductGroups.MullQuestionToAnswer, null, null, intQuestionID, intAnswerID);
                                     dicQuestionInfo[intMullID][intQuestionID].Answers.AnswerWithID(intAnswerID).FilterType = cpfRuleSets.DetermineObjectRuleFilterType(oProductGroupKey);
                                 }
                             }

@@ -130,12 +130,12 @@ namespace WeltaRia.Data
 			// If appropriate, build the product group object filter key
 			ProductGroupKey searchKey = useProductGroupDates ? new() : null;
 
-			bool useRegisteredLinkageTypes = useProductGroupDates && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.RegisteredGrilleApp, DataAccess.UsedProductGroupObjectFilterTypes);
-			bool useRawFormTypes = useProductGroupDates && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Form, DataAccess.UsedProductGroupObjectFilterTypes);
-			bool useCPFR = DataAccess.CPFRs is not null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Cpfr_GrilleApp, DataAccess.CPFRs.UsedFilterTypes);
-			bool useCPFR_FBC = DataAccess.CPFRs is not null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Cpfr_Form_By_Count, DataAccess.CPFRs.UsedFilterTypes);
-			bool useCPFR_FBW = DataAccess.CPFRs is not null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Cpfr_Form_By_Width, DataAccess.CPFRs.UsedFilterTypes);
-			bool useCPFR_GBW = DataAccess.CPFRs is not null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Cpfr_Grille_By_Width, DataAccess.CPFRs.UsedFilterTypes);
+			bool useRegisteredLinkageTypes = useProductGroupDates && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoGA, DataAccess.UsedProductGroupObjectFilterTypes);
+			bool useRawFormTypes = useProductGroupDates && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrilleApp, DataAccess.UsedProductGroupObjectFilterTypes);
+			bool useCPFR = DataAccess.CPFRs is not null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrilleApp, DataAccess.CPFRs.UsedFilterTypes);
+			bool useCPFR_FBC = DataAccess.CPFRs is not null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrilleAppAnswer, DataAccess.CPFRs.UsedFilterTypes);
+			bool useCPFR_FBW = DataAccess.CPFRs is not null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrilleType, DataAccess.CPFRs.UsedFilterTypes);
+			bool useCPFR_GBW = DataAccess.CPFRs is not null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrilleType, DataAccess.CPFRs.UsedFilterTypes);
 
 			if (useCPFR || useCPFR_FBC || useCPFR_FBW || useCPFR_GBW)
 			{
@@ -201,7 +201,7 @@ namespace WeltaRia.Data
 			{
 				FillGrilleAppProperties(ga, DataAccess);
 
-				FilteringTypes filterType = FilteringTypes.Performance;
+				FilteringTypes filterType = FilteringTypes.NotFiltered;
 				// The reset is needed because a cached clone may carry the product group from an
 				// earlier check.
 				ga.ActiveProductGroup = null;
@@ -212,17 +212,17 @@ namespace WeltaRia.Data
 				{
 					// NOTE: Have to reset here, since we could be using this same object several
 					// times and this could be a repeat check with different data.
-					searchKey.SetData(LinkedObjectsForProductGroups.RegisteredGrilleApp, WSID, WID, GAI);
+					searchKey.SetData(LinkedObjectsForProductGroups.WSIDtoWIDtoGA, WSID, WID, GAI);
 					filterType = GetObjectFilterType(DataAccess, searchKey, ga);
 				}
 
 				// The form-list check runs only when the registered-linkage check left the default
-				// Performance value.
-				if (useRawFormTypes && filterType == FilteringTypes.Performance)
+				// NotFiltered value.
+				if (useRawFormTypes && filterType == FilteringTypes.NotFiltered)
 				{
 					// If the GrilleApp did not match the custom Registered linkage types
 					//    , let's try to match it as part of the system form list.
-					searchKey.SetData(LinkedObjectsForProductGroups.Form, GAI);
+					searchKey.SetData(LinkedObjectsForProductGroups.GrilleApp, GAI);
 					filterType = GetObjectFilterType(DataAccess, searchKey, ga);
 				}
 
@@ -231,17 +231,17 @@ namespace WeltaRia.Data
 				{
 					// NOTE: Have to reset here, since we could be using this same object several
 					// times and this could be a repeat check with different data.
-					searchKey.SetData(LinkedObjectsForProductGroups.Cpfr_GrilleApp, null, null, null, null);
+					searchKey.SetData(LinkedObjectsForProductGroups.GrilleApp, null, null, null, null);
 					// The CPFR result overrides whatever the product-group checks produced.
 					filterType = DataAccess.CPFRs.DetermineObjectRuleFilterType(searchKey);
 				}
-				// The by-count rule is checked only while the object is still Performance or
-				// Reporting. Any other result from the earlier rules is final.
-				if ((filterType == FilteringTypes.Performance || filterType == FilteringTypes.Reporting) && useCPFR_FBC)
+				// The by-count rule is checked only while the object is still NotFiltered or
+				// ShowedByCentralizedProductRules. Any other result from the earlier rules is final.
+				if ((filterType == FilteringTypes.NotFiltered || filterType == FilteringTypes.ShowedByCentralizedProductRules) && useCPFR_FBC)
 				{
 					// NOTE: Have to reset here, since we could be using this same object several
 					// times and this could be a repeat check with different data.
-					searchKey.SetData(LinkedObjectsForProductGroups.Cpfr_Form_By_Count, null, null, null, ga.GAI);
+					searchKey.SetData(LinkedObjectsForProductGroups.GrilleAppAnswer, null, null, null, ga.GAI);
 					filterType = DataAccess.CPFRs.DetermineObjectRuleFilterType(searchKey);
 				}
 
@@ -330,11 +330,11 @@ namespace WeltaRia.Data
 			// If appropriate, build the product group object filter key
 			ProductGroupKey searchKey = useProductGroupDates ? new() : null;
 
-			bool useRegisteredLinkageTypes = useProductGroupDates && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.RegisteredGrillePattern, DataAccess.UsedProductGroupObjectFilterTypes);
-			bool useRawPatternTypes = useProductGroupDates && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Pattern, DataAccess.UsedProductGroupObjectFilterTypes);
+			bool useRegisteredLinkageTypes = useProductGroupDates && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoGP, DataAccess.UsedProductGroupObjectFilterTypes);
+			bool useRawPatternTypes = useProductGroupDates && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrillePattern, DataAccess.UsedProductGroupObjectFilterTypes);
 
-			bool useCPFR = DataAccess.CPFRs is not null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Cpfr_GrillePattern, DataAccess.CPFRs.UsedFilterTypes);
-			bool useCPFR_GBC = DataAccess.CPFRs is not null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Cpfr_Grille_By_Count, DataAccess.CPFRs.UsedFilterTypes);
+			bool useCPFR = DataAccess.CPFRs is not null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrillePattern, DataAccess.CPFRs.UsedFilterTypes);
+			bool useCPFR_GBC = DataAccess.CPFRs is not null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrillePatternAnswer, DataAccess.CPFRs.UsedFilterTypes);
 
 			if (useCPFR || useCPFR_GBC)
 			{
@@ -395,7 +395,7 @@ namespace WeltaRia.Data
 			{
 				FillGrillePatternProperties(gp, DataAccess);
 
-				FilteringTypes filterType = FilteringTypes.Performance;
+				FilteringTypes filterType = FilteringTypes.NotFiltered;
 				gp.ActiveProductGroup = null;
 
 				// NOTE: (Server Only) - If ProductGroupDates are active, make sure this GP passes PG object filters.
@@ -404,15 +404,15 @@ namespace WeltaRia.Data
 				{
 					// NOTE: Have to reset here, since we could be using this same object several
 					// times and this could be a repeat check with different data.
-					searchKey.SetData(LinkedObjectsForProductGroups.RegisteredGrillePattern, WSID, WID, GPI);
+					searchKey.SetData(LinkedObjectsForProductGroups.WSIDtoWIDtoGP, WSID, WID, GPI);
 					filterType = GetObjectFilterType(DataAccess, searchKey, gp);
 				}
 
-				if (useRawPatternTypes && filterType == FilteringTypes.Performance)
+				if (useRawPatternTypes && filterType == FilteringTypes.NotFiltered)
 				{
 					// If the GrillePattern did not match the custom Registered linkage types
 					//    , let's try to match it as part of the system pattern list.
-					searchKey.SetData(LinkedObjectsForProductGroups.Pattern, GPI);
+					searchKey.SetData(LinkedObjectsForProductGroups.GrillePattern, GPI);
 					filterType = GetObjectFilterType(DataAccess, searchKey, gp);
 				}
 
@@ -421,14 +421,14 @@ namespace WeltaRia.Data
 				{
 					// NOTE: Have to reset here, since we could be using this same object several
 					// times and this could be a repeat check with different data.
-					searchKey.SetData(LinkedObjectsForProductGroups.Cpfr_GrillePattern, null, null, null, null);
+					searchKey.SetData(LinkedObjectsForProductGroups.GrillePattern, null, null, null, null);
 					filterType = DataAccess.CPFRs.DetermineObjectRuleFilterType(searchKey);
 				}
-				if ((filterType == FilteringTypes.Performance || filterType == FilteringTypes.Reporting) && useCPFR_GBC)
+				if ((filterType == FilteringTypes.NotFiltered || filterType == FilteringTypes.ShowedByCentralizedProductRules) && useCPFR_GBC)
 				{
 					// NOTE: Have to reset here, since we could be using this same object several
 					// times and this could be a repeat check with different data.
-					searchKey.SetData(LinkedObjectsForProductGroups.Cpfr_Grille_By_Count, null, null, null, gp.GPI);
+					searchKey.SetData(LinkedObjectsForProductGroups.GrillePatternAnswer, null, null, null, gp.GPI);
 					filterType = DataAccess.CPFRs.DetermineObjectRuleFilterType(searchKey);
 				}
 
@@ -438,9 +438,9 @@ namespace WeltaRia.Data
 
 				if (found)
 				{
-					// Question product groups are always filtered as Performance here, not by
+					// Question product groups are always filtered as NotFiltered here, not by
 					// gp.FilterType as they are for grille apps.
-					LoadGrilleQuestionProductGroups(gp.Questions, WID, WSID, gp.GPI, false, useProductGroupDates, searchKey, DataAccess, FilteringTypes.Performance);
+					LoadGrilleQuestionProductGroups(gp.Questions, WID, WSID, gp.GPI, false, useProductGroupDates, searchKey, DataAccess, FilteringTypes.NotFiltered);
 				}
 				else
 				{
@@ -463,7 +463,7 @@ namespace WeltaRia.Data
 						{
 							gp.InitDatabaseObjects(WID);
 						}
-						LoadGrilleQuestionProductGroups(gp.Questions, WID, WSID, gp.GPI, false, useProductGroupDates, searchKey, DataAccess, FilteringTypes.Performance);
+						LoadGrilleQuestionProductGroups(gp.Questions, WID, WSID, gp.GPI, false, useProductGroupDates, searchKey, DataAccess, FilteringTypes.NotFiltered);
 					}
 					else
 					{

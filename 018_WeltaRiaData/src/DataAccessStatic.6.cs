@@ -63,10 +63,10 @@ namespace WeltaRia.Data
 
             // Figure out if we need to call the product group filtering routine.  We need to call it if we're on the product group page or if we're
             // creating a filtered dictionary.
-            bool bLinkedObjectGrilleAppFilterUsed = (bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrilleAppSuperAndProduct, DataAccess.UsedProductGroupObjectFilterTypes));
-            bool bLinkedObjectGrilleAppWindowFilterUsed = (bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrilleAppWindow, DataAccess.UsedProductGroupObjectFilterTypes));
-            bool bLinkedObjectGrilleAppWindowFilterUsedFromCPFRs = DataAccess.CPFRs != null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.CPFRGrilleAppWindow, DataAccess.CPFRs.UsedFilterTypes);
-            bool bLinkedObjectGrilleAppFilterUsedFromCPFRs = DataAccess.CPFRs != null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.CPFRGrilleApp, DataAccess.CPFRs.UsedFilterTypes);
+            bool bLinkedObjectGrilleAppFilterUsed = (bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrilleApp, DataAccess.UsedProductGroupObjectFilterTypes));
+            bool bLinkedObjectGrilleAppWindowFilterUsed = (bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoGA, DataAccess.UsedProductGroupObjectFilterTypes));
+            bool bLinkedObjectGrilleAppWindowFilterUsedFromCPFRs = DataAccess.CPFRs != null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrilleApp, DataAccess.CPFRs.UsedFilterTypes);
+            bool bLinkedObjectGrilleAppFilterUsedFromCPFRs = DataAccess.CPFRs != null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrilleAppAnswer, DataAccess.CPFRs.UsedFilterTypes);
 
             // The rule hash is built once, before the loop, and only when some central rule of
             // either grille app kind is in use. The per-row central lookups below rely on it.
@@ -135,7 +135,7 @@ namespace WeltaRia.Data
 
                         if (bLinkedObjectGrilleAppWindowFilterUsed)
                         {
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleAppWindow, WSID, WID, nGAI);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.WSIDtoWIDtoGA, WSID, WID, nGAI);
                             oFilteringType = GetObjectFilterType(DataAccess, oProductGroupKey, tempGrilleApp);
                         }
 
@@ -151,19 +151,19 @@ namespace WeltaRia.Data
                         if (bLinkedObjectGrilleAppWindowFilterUsedFromCPFRs)
                         {
                             // Central rules run after the product-group checks and overwrite their
-                            // result. A product-group Filtered or AutoFiltered value can therefore
+                            // result. A product-group result, filtered or not, can therefore
                             // be replaced here.
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.CPFRGrilleAppWindow, null, null, null, null);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleApp, null, null, null, null);
 
                             oFilteringType = DataAccess.CPFRs.DetermineObjectRuleFilterType(oProductGroupKey);
                         }
 
                         // The per-app central rule is consulted only while nothing stronger than
-                        // AutoFiltered has been decided. A hard filter from the window-level rule
+                        // ShowedByCentralizedProductRules has been decided. A hard filter from the window-level rule
                         // is kept.
-                        if ((oFilteringType == FilteringTypes.NotFiltered || oFilteringType == FilteringTypes.AutoFiltered) && bLinkedObjectGrilleAppFilterUsedFromCPFRs)
+                        if ((oFilteringType == FilteringTypes.NotFiltered || oFilteringType == FilteringTypes.ShowedByCentralizedProductRules) && bLinkedObjectGrilleAppFilterUsedFromCPFRs)
                         {
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.CPFRGrilleApp, null, null, null, tempGrilleApp.GAI);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrilleAppAnswer, null, null, null, tempGrilleApp.GAI);
 
                             oFilteringType = DataAccess.CPFRs.DetermineObjectRuleFilterType(oProductGroupKey);
                         }
@@ -301,10 +301,10 @@ namespace WeltaRia.Data
 
             // Figure out if we need to call the product group filtering routine.  We need to call it if we're on the product group page or if we're
             // creating a filtered dictionary.
-            bool bLinkedObjectGrillePatternFilterUsed = (bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrillePatternSuperAndProduct, DataAccess.UsedProductGroupObjectFilterTypes));
-            bool bLinkedObjectGrillePatternWindowFilterUsed = (bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrillePatternWindow, DataAccess.UsedProductGroupObjectFilterTypes));
-            bool bLinkedObjectGrillePatternWindowFilterUsedFromCPFRs = DataAccess.CPFRs != null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.CPFRGrillePatternWindow, DataAccess.CPFRs.UsedFilterTypes);
-            bool bLinkedObjectGrillePatternFilterUsedFromCPFRs = DataAccess.CPFRs != null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.CPFRGrillePattern, DataAccess.CPFRs.UsedFilterTypes);
+            bool bLinkedObjectGrillePatternFilterUsed = (bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrillePattern, DataAccess.UsedProductGroupObjectFilterTypes));
+            bool bLinkedObjectGrillePatternWindowFilterUsed = (bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoGP, DataAccess.UsedProductGroupObjectFilterTypes));
+            bool bLinkedObjectGrillePatternWindowFilterUsedFromCPFRs = DataAccess.CPFRs != null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrillePattern, DataAccess.CPFRs.UsedFilterTypes);
+            bool bLinkedObjectGrillePatternFilterUsedFromCPFRs = DataAccess.CPFRs != null && DataAccess.CPFRs.Count > 0 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrillePatternAnswer, DataAccess.CPFRs.UsedFilterTypes);
 
             // As with grille apps, the rule hash is built once before the rows are read, and the
             // key may be replaced through ref.
@@ -365,7 +365,7 @@ namespace WeltaRia.Data
 
                         if (bLinkedObjectGrillePatternWindowFilterUsed)
                         {
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrillePatternWindow, WSID, WID, nGPI);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.WSIDtoWIDtoGP, WSID, WID, nGPI);
                             oFilteringType = GetObjectFilterType(DataAccess, oProductGroupKey, tempGrillePattern);
                         }
 
@@ -381,16 +381,16 @@ namespace WeltaRia.Data
                         {
                             // Central rules run after product-group filtering and take precedence
                             // over it.
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.CPFRGrillePatternWindow, null, null, null, null);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrillePattern, null, null, null, null);
 
                             oFilteringType = DataAccess.CPFRs.DetermineObjectRuleFilterType(oProductGroupKey);
                         }
 
                         // The per-pattern central rule may only upgrade NotFiltered or
-                        // AutoFiltered. A Filtered result from the window rule stands.
-                        if ((oFilteringType == FilteringTypes.NotFiltered || oFilteringType == FilteringTypes.AutoFiltered) && bLinkedObjectGrillePatternFilterUsedFromCPFRs)
+                        // ShowedByCentralizedProductRules. A Filtered result from the window rule stands.
+                        if ((oFilteringType == FilteringTypes.NotFiltered || oFilteringType == FilteringTypes.ShowedByCentralizedProductRules) && bLinkedObjectGrillePatternFilterUsedFromCPFRs)
                         {
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.CPFRGrillePattern, null, null, null, tempGrillePattern.GPI);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrillePatternAnswer, null, null, null, tempGrillePattern.GPI);
 
                             oFilteringType = DataAccess.CPFRs.DetermineObjectRuleFilterType(oProductGroupKey);
                         }

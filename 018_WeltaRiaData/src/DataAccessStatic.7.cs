@@ -80,9 +80,9 @@ namespace WeltaRia.Data
                 cmd.CommandText = sql;
 
                 bool bCheck_LO_GrillPatternQuestionDisplay = bUseProductGroups
-                                                             && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrillePatternQuestionDisplay, DataAccess.UsedProductGroupObjectFilterTypes);
+                                                             && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoGPtoGPQuestion, DataAccess.UsedProductGroupObjectFilterTypes);
                 bool bCheck_LO_QuestionDisplay = bUseProductGroups
-                                                 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.QuestionDisplay, DataAccess.UsedProductGroupObjectFilterTypes);
+                                                 && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Question, DataAccess.UsedProductGroupObjectFilterTypes);
 
                 //Get the questions first
                 using (IDataReader rdr = cmd.ExecuteReader())
@@ -110,26 +110,26 @@ namespace WeltaRia.Data
                         question.UOMConversion = Convert.ToBoolean(Convert.ToInt32(((IDataRecord) rdr)["uomConversion"]));
                         question.DisplayName = Translate(((IDataRecord) rdr)["DisplayName"].ToString(), TranslationTables.Questions, question.QuestionID.ToString(), "DisplayName", DataAccess.EnableTranslator, DataAccess.Translator);
 
-                        FilteringTypes ftQ_Gptq = FilteringTypes.Filtered_NotExist;
+                        FilteringTypes ftQ_Gptq = FilteringTypes.NotFiltered;
                         question.ActiveProductGroup = null; //not needed to note which group was used to define the filter type
 
                         // The grille-specific filter keyed by window style, window, pattern and
                         // question is tried first. The generic question filter below is used only
-                        // when that lookup returns Filtered_NotExist.
+                        // when that lookup returns NotFiltered.
                         if (bCheck_LO_GrillPatternQuestionDisplay)
                         {
                             // oProductGroupKey is one shared instance that is overwritten for
                             // every lookup. Its contents after this method returns are those of
                             // the last lookup made.
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrillePatternQuestionDisplay, WSID, WID, GPI, question.QuestionID);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.WSIDtoWIDtoGPtoGPQuestion, WSID, WID, GPI, question.QuestionID);
                             ftQ_Gptq = GetObjectFilterType(DataAccess, oProductGroupKey, question);
                         }
                      
                         // This is the fallback, so a grille-level entry always takes precedence
                         // over a plain question-level entry.
-                        if (bCheck_LO_QuestionDisplay && ftQ_Gptq == FilteringTypes.Filtered_NotExist)
+                        if (bCheck_LO_QuestionDisplay && ftQ_Gptq == FilteringTypes.NotFiltered)
                         {
-                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.QuestionDisplay, question.QuestionID);
+                            oProductGroupKey.SetData(LinkedObjectsForProductGroups.Question, question.QuestionID);
                              ftQ_Gptq = GetObjectFilterType(DataAccess, oProductGroupKey, question);
                         }
 
@@ -353,9 +353,9 @@ namespace WeltaRia.Data
                     cmd.CommandText = sql;
 
                     bool bCheck_LO_GrillPatternAnswerCDisplay = bUseProductGroups
-                        && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.GrillePatternAnswerDisplay, DataAccess.UsedProductGroupObjectFilterTypes);
+                        && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoGPtoGPQuestiontoGPAnswer, DataAccess.UsedProductGroupObjectFilterTypes);
                     bool bCheck_LO_AnswerDisplay = bUseProductGroups
-                        && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.AnswerDisplay, DataAccess.UsedProductGroupObjectFilterTypes);
+                        && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Answer, DataAccess.UsedProductGroupObjectFilterTypes);
 
                     // Holds the answer IDs already added to currentQuestion. It is cleared
                     // whenever the question changes, so its size never exceeds one question's
@@ -506,7 +506,7 @@ namespace WeltaRia.Data
                                 }
                             }
 
-                            FilteringTypes ftA_Gptq = FilteringTypes.Filtered_NotExist;
+                            FilteringTypes ftA_Gptq = FilteringTypes.NotFiltered;
                             answer.ActiveProductGroup = null; //not needed to note which group was used to define the filter type
 
                             // Answers use the same precedence as questions: the grille-specific
@@ -514,13 +514,13 @@ namespace WeltaRia.Data
                             // the plain answer key only if nothing was found.
                             if (bCheck_LO_GrillPatternAnswerCDisplay)
                             {
-                                oProductGroupKey.SetData(LinkedObjectsForProductGroups.GrillePatternAnswerDisplay, WSID, WID, GPI, currentQuestion.QuestionID, answer.ID);
+                                oProductGroupKey.SetData(LinkedObjectsForProductGroups.WSIDtoWIDtoGPtoGPQuestiontoGPAnswer, WSID, WID, GPI, currentQuestion.QuestionID, answer.ID);
                                 ftA_Gptq = GetObjectFilterType(DataAccess, oProductGroupKey, answer);
                             }
                           
-                            if (bCheck_LO_AnswerDisplay && ftA_Gptq == FilteringTypes.Filtered_NotExist)
+                            if (bCheck_LO_AnswerDisplay && ftA_Gptq == FilteringTypes.NotFiltered)
                             {
-                                oProductGroupKey.SetData(LinkedObjectsForProductGroups.AnswerDisplay, answer.ID);
+                                oProductGroupKey.SetData(LinkedObjectsForProductGroups.Answer, answer.ID);
                                 ftA_Gptq = GetObjectFilterType(DataAccess, oProductGroupKey, answer);
                             }
                           

@@ -24,10 +24,10 @@ namespace WeltaRia.Data
 
 			Questions = new();
 
-			bUseGrilleAppFilterTypes = (bUseProductGroups && ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupsFlags.DGIDFilterType, DataAccess.UsedProductGroupObjectFilterTypes));
-			bUseGrilleAppAnswerFilterTypes = (bUseProductGroups && ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupsFlags.QuestionFilterType, DataAccess.UsedProductGroupObjectFilterTypes));
+			bUseGrilleAppFilterTypes = (bUseProductGroups && ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoGAtoGAQuestion, DataAccess.UsedProductGroupObjectFilterTypes));
+			bUseGrilleAppAnswerFilterTypes = (bUseProductGroups && ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupsFlags.Question, DataAccess.UsedProductGroupObjectFilterTypes));
 			 
-			bUseCentralizedProductFilterRules = (DataAccess.CPFRs != null && DataAccess.CPFRs.Count > 0 && ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupsFlags.QuestionFilterType, DataAccess.CPFRs.UsedFilterTypes));
+			bUseCentralizedProductFilterRules = (DataAccess.CPFRs != null && DataAccess.CPFRs.Count > 0 && ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupsFlags.Question, DataAccess.CPFRs.UsedFilterTypes));
 
 			// The rules hash is built into the caller's key before any question is read; it is
 			// built again before the answers because the answer rules use a different filter flag.
@@ -74,18 +74,18 @@ namespace WeltaRia.Data
 						Question.QuestionType = (QuestionTypes)System.Convert.ToInt32(Reader["QuestionType"]);
 						Question.UOMConversion = System.Convert.ToBoolean(System.Convert.ToInt32(Reader["uomConversion"]));
 						Question.DisplayName = Translate(Reader["DisplayName"].ToString(), TranslationTables.GrilleAppQuestion, Question.QuestionID.ToString(), "DisplayName", DataAccess.EnableTranslator, DataAccess.Translator);
-						objFilterType = ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotApplicable;
+						objFilterType = ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotFiltered;
 						Question.ActiveProductGroup = null;
 						// Product-group lookup order: the grille/window/question link is tried
 						// first, and the plain question link only when the first lookup gives
-						// NotApplicable. The same key object is reused, so SetData must run before
+						// NotFiltered. The same key object is reused, so SetData must run before
 						// each lookup.
 						if (bUseGrilleAppFilterTypes)
 						{
-							oProductGroupKey.SetData(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroups.GrilleAppDGIDQuestion, WSID, WID, GAI, Question.QuestionID);
+							oProductGroupKey.SetData(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroups.WSIDtoWIDtoGAtoGAQuestion, WSID, WID, GAI, Question.QuestionID);
 							objFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, Question);
 						}
-						if (bUseGrilleAppAnswerFilterTypes && objFilterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotApplicable)
+						if (bUseGrilleAppAnswerFilterTypes && objFilterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotFiltered)
 						{
 							oProductGroupKey.SetData(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroups.Question, Question.QuestionID);
 							objFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, Question);
@@ -94,7 +94,7 @@ namespace WeltaRia.Data
 						// type found from product groups above. They are skipped when the grille
 						// itself is filtered out, so questions of an excluded grille keep their
 						// product-group result.
-						if ((GrilleFilterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.FilteredIn || GrilleFilterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotApplicable) && bUseCentralizedProductFilterRules)
+						if ((GrilleFilterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.ShowedByCentralizedProductRules || GrilleFilterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotFiltered) && bUseCentralizedProductFilterRules)
 						{
 							oProductGroupKey.SetData(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroups.Question, Question.QuestionID, null, null, null);
 							objFilterType = DataAccess.CPFRs.DetermineObjectRuleFilterType(oProductGroupKey);
@@ -245,10 +245,10 @@ namespace WeltaRia.Data
 
 					//Filter Types for QuestionToAnswer 
 					//Set Filterable flag
-					bUseGrilleAppAnswerFilterTypes = (bUseProductGroups && ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupsFlags.GrilleApp_DGID_Question_Answer, DataAccess.UsedProductGroupObjectFilterTypes));
+					bUseGrilleAppAnswerFilterTypes = (bUseProductGroups && ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupsFlags.WSIDtoWIDtoGAtoGAQuestiontoGAAnswer, DataAccess.UsedProductGroupObjectFilterTypes));
 					bUseGrilleAppFilterTypes = (bUseProductGroups && ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupsFlags.Answer, DataAccess.UsedProductGroupObjectFilterTypes));
 				 
-					bUseCentralizedProductFilterRules = (DataAccess.CPFRs != null && DataAccess.CPFRs.Count > 0 && ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupsFlags.QuestionAnswer, DataAccess.CPFRs.UsedFilterTypes));
+					bUseCentralizedProductFilterRules = (DataAccess.CPFRs != null && DataAccess.CPFRs.Count > 0 && ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroupsFlags.QuestionToAnswer, DataAccess.CPFRs.UsedFilterTypes));
 
 					if (bUseCentralizedProductFilterRules)
 					{
@@ -311,14 +311,14 @@ namespace WeltaRia.Data
 									Answer.StringValue = resultString;
 								}
 
-								objFilterType = ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotApplicable;
+								objFilterType = ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotFiltered;
 								Answer.ActiveProductGroup = null;
 								if (bUseGrilleAppAnswerFilterTypes)
 								{
-									oProductGroupKey.SetData(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroups.GrilleAppDGIDQuestionAnswer, WSID, WID, GAI, Question.QuestionID, Answer.ID);
+									oProductGroupKey.SetData(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroups.WSIDtoWIDtoGAtoGAQuestiontoGAAnswer, WSID, WID, GAI, Question.QuestionID, Answer.ID);
 									objFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, Answer);
 								}
-								if (bUseGrilleAppFilterTypes && objFilterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotApplicable)
+								if (bUseGrilleAppFilterTypes && objFilterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotFiltered)
 								{
 									oProductGroupKey.SetData(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroups.Answer, Answer.ID);
 									objFilterType = GetObjectFilterType(DataAccess, oProductGroupKey, Answer);
@@ -326,9 +326,9 @@ namespace WeltaRia.Data
 								// Central answer rules apply only when the parent question is
 								// filtered in or not applicable, and they override the
 								// product-group result.
-								if ((Question.FilterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.FilteredIn || Question.FilterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotApplicable) && bUseCentralizedProductFilterRules)
+								if ((Question.FilterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.ShowedByCentralizedProductRules || Question.FilterType == ZALDETIA.CommonLibrary.ProductGroups.FilteringTypes.NotFiltered) && bUseCentralizedProductFilterRules)
 								{
-									oProductGroupKey.SetData(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroups.QuestionAnswer, Question.QuestionID, Answer.ID, null, null);
+									oProductGroupKey.SetData(ZALDETIA.CommonLibrary.ProductGroups.LinkedObjectsForProductGroups.QuestionToAnswer, Question.QuestionID, Answer.ID, null, null);
 									objFilterType = DataAccess.CPFRs.DetermineObjectRuleFilterType(oProductGroupKey);
 								}
 								Answer.FilterType = objFilterType;

@@ -55,7 +55,7 @@ namespace WeltaRia.Data
             if (iWindowSet.HasValue && iSeriesID.HasValue)
                 checkForWindowset =
                         cpfRuleSets != null && cpfRuleSets.Count > 0 &&
-                        LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Windowset
+                        LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowSet
                                                                                                     , cpfRuleSets.UsedFilterTypes);
             else
                 if (iSeriesID.HasValue)
@@ -64,14 +64,14 @@ namespace WeltaRia.Data
                         LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Series
                                                                                                     , cpfRuleSets.UsedFilterTypes);
 
-            // Returns NA when the rule set is null, is empty, or does not use the relevant filter
+            // Returns NotFiltered when the rule set is null, is empty, or does not use the relevant filter
             // type; no hash is built in that case.
             if (checkForWindowset || checkForSeries)
             {
                 ProductGroupKey hashKey = new ProductGroupKey();
                 if (checkForWindowset)
                 {
-                    hashKey.SetData(LinkedObjectsForProductGroups.Windowset
+                    hashKey.SetData(LinkedObjectsForProductGroups.WindowSet
                                     , null
                                     , null
                                     , iSeriesID.Value
@@ -91,7 +91,7 @@ namespace WeltaRia.Data
             }
             else
             {
-                return FilteringTypes.NA;
+                return FilteringTypes.NotFiltered;
             }
         }
 
@@ -424,9 +424,9 @@ namespace WeltaRia.Data
 
             FilteringTypes filterType;
 
-            if (bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Windowset, UsedProductGroupObjectFilterTypes))
+            if (bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowSet, UsedProductGroupObjectFilterTypes))
             {
-                hashKey.SetData(LinkedObjectsForProductGroups.Windowset, iWindowSet);
+                hashKey.SetData(LinkedObjectsForProductGroups.WindowSet, iWindowSet);
                 filterType = ProductGroupHelper.GetObjectFilterType(ProductGroups, hashKey, ClientID, BizSegmentCode, /* parent */ oWindowSet);
             }
             else
@@ -434,30 +434,30 @@ namespace WeltaRia.Data
                 // Without windowset product groups, a previously set active group is cleared so it
                 // does not outlive the filter it came from.
                 oWindowSet.ActiveProductGroup = null;
-                filterType = FilteringTypes.NA;
+                filterType = FilteringTypes.NotFiltered;
             }
             oWindowSet.FilterType = filterType;
 
-            bool dimensionWindowsetProductGroupsUsed = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.DimensionWindowset, UsedProductGroupObjectFilterTypes);
+            bool dimensionWindowsetProductGroupsUsed = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoDim, UsedProductGroupObjectFilterTypes);
             bool dimensionProductGroupsUsed = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Dimension, UsedProductGroupObjectFilterTypes);
-            bool answerWindowsetProductGroupsUsed = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.AnswerWindowset, UsedProductGroupObjectFilterTypes);
+            bool answerWindowsetProductGroupsUsed = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoDimtoDimAns, UsedProductGroupObjectFilterTypes);
             bool answerProductGroupsUsed = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Answer, UsedProductGroupObjectFilterTypes);
-            bool questionWindowsetProductGroupsUsed = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.QuestionWindowset, UsedProductGroupObjectFilterTypes);
+            bool questionWindowsetProductGroupsUsed = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoLayoutQ, UsedProductGroupObjectFilterTypes);
             bool questionProductGroupsUsed = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Question, UsedProductGroupObjectFilterTypes);
-            bool answerQuestionWindowsetProductGroupsUsed = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.AnswerQuestionWindowset, UsedProductGroupObjectFilterTypes);
-            bool answerQuestionProductGroupsUsed = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.AnswerQuestion, UsedProductGroupObjectFilterTypes);
+            bool answerQuestionWindowsetProductGroupsUsed = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WSIDtoLayoutQtoLayoutA, UsedProductGroupObjectFilterTypes);
+            bool answerQuestionProductGroupsUsed = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.Answer, UsedProductGroupObjectFilterTypes);
 
 
             // The windowset-specific rule types count only when a rule set exists, has at least
             // one rule, and lists that filter type as used.
             bool specificWindowsetDimUsed = (cpfRuleSets != null) && (cpfRuleSets.Count > 0) &&
-                                             LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowsetSpecificDimension, cpfRuleSets.UsedFilterTypes);
+                                             LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowsetDimension, cpfRuleSets.UsedFilterTypes);
             bool specificWindowsetDimAnsUsed = (cpfRuleSets != null) && (cpfRuleSets.Count > 0) &&
-                                             LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowsetSpecificDimensionAnswer, cpfRuleSets.UsedFilterTypes);
+                                             LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowsetDimensionAnswer, cpfRuleSets.UsedFilterTypes);
             bool specificWindowsetQstnUsed = (cpfRuleSets != null) && (cpfRuleSets.Count > 0) &&
-                                             LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowsetSpecificQuestion, cpfRuleSets.UsedFilterTypes);
+                                             LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowsetQuestion, cpfRuleSets.UsedFilterTypes);
             bool specificWindowsetQstnAnsUsed = (cpfRuleSets != null) && (cpfRuleSets.Count > 0) &&
-                                             LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowsetSpecificQuestionAnswer, cpfRuleSets.UsedFilterTypes);
+                                             LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.WindowsetQuestionToAnswer, cpfRuleSets.UsedFilterTypes);
 
             if (specificWindowsetDimUsed || specificWindowsetDimAnsUsed ||
                 specificWindowsetQstnUsed || specificWindowsetQstnAnsUsed)
@@ -468,29 +468,29 @@ namespace WeltaRia.Data
                 BuildProductFilterRulesHash(cpfRuleSets, ref hashKey);
             }
 
-            // Each dimension and each answer starts at NA with no active product group. This way a
+            // Each dimension and each answer starts at NotFiltered with no active product group. This way a
             // value from an earlier pass or an earlier item never carries over.
             foreach (Dimension dim in oWindowSet.Dimensions)
             {
-                filterType = FilteringTypes.NA;
+                filterType = FilteringTypes.NotFiltered;
                 dim.ActiveProductGroup = null;
                 if (dimensionWindowsetProductGroupsUsed)
                 {
-                    hashKey.SetData(LinkedObjectsForProductGroups.DimensionWindowset, iWindowSet, dim.DimensionID);
+                    hashKey.SetData(LinkedObjectsForProductGroups.WSIDtoDim, iWindowSet, dim.DimensionID);
                     filterType = ProductGroupHelper.GetObjectFilterType(ProductGroups, hashKey, ClientID, BizSegmentCode, /* parent */ dim);
                 }
                 // The general dimension group is a fallback. It is consulted only when the
-                // windowset-scoped lookup is off or returned NA.
-                if (dimensionProductGroupsUsed && filterType == FilteringTypes.NA)
+                // windowset-scoped lookup is off or returned NotFiltered.
+                if (dimensionProductGroupsUsed && filterType == FilteringTypes.NotFiltered)
                 {
                     hashKey.SetData(LinkedObjectsForProductGroups.Dimension, dim.DimensionID);
                     filterType = ProductGroupHelper.GetObjectFilterType(ProductGroups, hashKey, ClientID, BizSegmentCode, /* parent */ dim);
                 }
                 // When a windowset-specific dimension rule is in use, its result replaces any
-                // product-group result for the dimension, including a non-NA one.
+                // product-group result for the dimension, including a filtered one.
                 if (specificWindowsetDimUsed)
                 {
-                    hashKey.SetData(LinkedObjectsForProductGroups.WindowsetSpecificDimension, dim.DimensionID, null, null, null);
+                    hashKey.SetData(LinkedObjectsForProductGroups.WindowsetDimension, dim.DimensionID, null, null, null);
                     filterType = cpfRuleSets.DetermineObjectRuleFilterType(hashKey);
                 }
                 dim.FilterType = filterType;
@@ -498,27 +498,27 @@ namespace WeltaRia.Data
 
                 foreach (Answer ans in dim.Answers)
                 {
-                    filterType = FilteringTypes.NA;
+                    filterType = FilteringTypes.NotFiltered;
                     ans.ActiveProductGroup = null;
                     if (answerWindowsetProductGroupsUsed)
                     {
-                        hashKey.SetData(LinkedObjectsForProductGroups.AnswerWindowset, iWindowSet, dim.DimensionID, ans.ID);
+                        hashKey.SetData(LinkedObjectsForProductGroups.WSIDtoDimtoDimAns, iWindowSet, dim.DimensionID, ans.ID);
                         filterType = ProductGroupHelper.GetObjectFilterType(ProductGroups, hashKey, ClientID, BizSegmentCode, /* parent */ ans);
                     }
                     // The answer-wide group applies only when the windowset-scoped answer lookup
                     // gave NA.
-                    if (answerProductGroupsUsed && filterType == FilteringTypes.NA)
+                    if (answerProductGroupsUsed && filterType == FilteringTypes.NotFiltered)
                     {
                         hashKey.SetData(LinkedObjectsForProductGroups.Answer, ans.ID);
                         filterType = ProductGroupHelper.GetObjectFilterType(ProductGroups, hashKey, ClientID, BizSegmentCode, /* parent */ ans);
                     }
                     // The answer-level windowset rule is consulted only while the parent dimension
-                    // is NA or Catalog. For any other dimension result, the answer keeps its
+                    // is NotFiltered or ShowedByCentralizedProductRules. For any other dimension result, the answer keeps its
                     // product-group result. This reads dim.FilterType, so the assignment above the
                     // answer loop must stay before this loop.
-                    if ((dim.FilterType == FilteringTypes.NA || dim.FilterType == FilteringTypes.Catalog) && specificWindowsetDimAnsUsed)
+                    if ((dim.FilterType == FilteringTypes.NotFiltered || dim.FilterType == FilteringTypes.ShowedByCentralizedProductRules) && specificWindowsetDimAnsUsed)
                     {
-                        hashKey.SetData(LinkedObjectsForProductGroups.WindowsetSpecificDimensionAnswer, dim.DimensionID, ans.ID, null, null);
+                        hashKey.SetData(LinkedObjectsForProductGroups.WindowsetDimensionAnswer, dim.DimensionID, ans.ID, null, null);
                         filterType = cpfRuleSets.DetermineObjectRuleFilterType(hashKey);
                     }
 
@@ -530,17 +530,17 @@ namespace WeltaRia.Data
 
             foreach (Question question in oWindowSet.LayoutQuestions)
             {
-                filterType = FilteringTypes.NA;
+                filterType = FilteringTypes.NotFiltered;
                 question.ActiveProductGroup = null;
 
                 if (questionWindowsetProductGroupsUsed)
                 {
-                    hashKey.SetData(LinkedObjectsForProductGroups.QuestionWindowset, iWindowSet, question.QuestionID);
+                    hashKey.SetData(LinkedObjectsForProductGroups.WSIDtoLayoutQ, iWindowSet, question.QuestionID);
                     filterType = ProductGroupHelper.GetObjectFilterType(ProductGroups, hashKey, ClientID, BizSegmentCode, /* parent */ question);
                 }
                 // The question-wide group applies only when the windowset-scoped question lookup
                 // gave NA.
-                if (questionProductGroupsUsed && filterType == FilteringTypes.NA)
+                if (questionProductGroupsUsed && filterType == FilteringTypes.NotFiltered)
                 {
                     hashKey.SetData(LinkedObjectsForProductGroups.Question, question.QuestionID);
                     filterType = ProductGroupHelper.GetObjectFilterType(ProductGroups, hashKey, ClientID, BizSegmentCode, /* parent */ question);
@@ -549,34 +549,34 @@ namespace WeltaRia.Data
                 // the product-group result for the question.
                 if (specificWindowsetQstnUsed)
                 {
-                    hashKey.SetData(LinkedObjectsForProductGroups.WindowsetSpecificQuestion, question.QuestionID, null, null, null);
+                    hashKey.SetData(LinkedObjectsForProductGroups.WindowsetQuestion, question.QuestionID, null, null, null);
                     filterType = cpfRuleSets.DetermineObjectRuleFilterType(hashKey);
                 }
                 question.FilterType = filterType;
 
                 foreach (Answer ans in question.Answers)
                 {
-                    filterType = FilteringTypes.NA;
+                    filterType = FilteringTypes.NotFiltered;
                     ans.ActiveProductGroup = null;
 
                     if (answerQuestionWindowsetProductGroupsUsed)
                     {
-                        hashKey.SetData(LinkedObjectsForProductGroups.AnswerQuestionWindowset, iWindowSet, question.QuestionID, ans.ID);
+                        hashKey.SetData(LinkedObjectsForProductGroups.WSIDtoLayoutQtoLayoutA, iWindowSet, question.QuestionID, ans.ID);
                         filterType = ProductGroupHelper.GetObjectFilterType(ProductGroups, hashKey, ClientID, BizSegmentCode, /* parent */ ans);
                     }
                     // The answer-wide group applies only when the windowset-scoped lookup for this
                     // question's answer gave NA.
-                    if (answerQuestionProductGroupsUsed && filterType == FilteringTypes.NA)
+                    if (answerQuestionProductGroupsUsed && filterType == FilteringTypes.NotFiltered)
                     {
-                        hashKey.SetData(LinkedObjectsForProductGroups.AnswerQuestion, ans.ID);
+                        hashKey.SetData(LinkedObjectsForProductGroups.Answer, ans.ID);
                         filterType = ProductGroupHelper.GetObjectFilterType(ProductGroups, hashKey, ClientID, BizSegmentCode, /* parent */ ans);
                     }
                     // The question answer only gets its windowset-specific rule when the parent
-                    // question is NA or Catalog. This depends on question.FilterType having been
+                    // question is NotFiltered or ShowedByCentralizedProductRules. This depends on question.FilterType having been
                     // assigned before the answers are walked.
-                    if ((question.FilterType == FilteringTypes.NA || question.FilterType == FilteringTypes.Catalog) && specificWindowsetQstnAnsUsed)
+                    if ((question.FilterType == FilteringTypes.NotFiltered || question.FilterType == FilteringTypes.ShowedByCentralizedProductRules) && specificWindowsetQstnAnsUsed)
                     {
-                        hashKey.SetData(LinkedObjectsForProductGroups.WindowsetSpecificQuestionAnswer, question.QuestionID, ans.ID, null, null);
+                        hashKey.SetData(LinkedObjectsForProductGroups.WindowsetQuestionToAnswer, question.QuestionID, ans.ID, null, null);
                         filterType = cpfRuleSets.DetermineObjectRuleFilterType(hashKey);
                     }
                     ans.FilterType = filterType;

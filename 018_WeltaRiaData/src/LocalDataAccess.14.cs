@@ -632,7 +632,7 @@ namespace WeltaRia.Data
         public bool DetermineCPRFForWindowsetOrSeries(int? iWindowSet, int? iSeriesID)
         {
             return DataAccessStatic.DetermineCPRFForWindowsetOrSeries(iWindowSet, iSeriesID,
-                this.CentralizedProductFilterRules) == FilteringTypes.ALLOWED;
+                this.CentralizedProductFilterRules) == FilteringTypes.RemovedByCentralizedProductRules;
         }
 
         public int GetPublishVersion()

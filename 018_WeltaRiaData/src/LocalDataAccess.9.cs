@@ -82,15 +82,15 @@ namespace WeltaRia.Data
                         // This is the per-window-set link type, picked by orientation. Interior
                         // mulls use the interior product group list and every other orientation
                         // uses the exterior one.
-                        LinkedObjectsForProductGroups type1Answer = type == MullOrientations.Interior ? LinkedObjectsForProductGroups.MullInteriorAnswer :
-                                                                                                        LinkedObjectsForProductGroups.MullExteriorAnswer;
+                        LinkedObjectsForProductGroups type1Answer = type == MullOrientations.Interior ? LinkedObjectsForProductGroups.WSIDToMullH :
+                                                                                                        LinkedObjectsForProductGroups.WSIDToMullV;
 
                         // Product group filtering by the mull answer itself applies only when the
                         // caller asks for product groups and the MullAnswer filter type is in use.
                         bool useProductGroup = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullAnswer, this.UsedProductGroupObjectFilterTypes);
                         // The per-window-set product group check needs the orientation-specific
                         // flag as well as bUseProductGroups.
-                        bool useProductGroupsPerWindowSet = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(type == MullOrientations.Interior ? LinkedObjectsForProductGroupsFlags.ProductGroup_MullInteriorAnswer : LinkedObjectsForProductGroupsFlags.ProductGroup_MullExteriorAnswer, this.UsedProductGroupObjectFilterTypes);
+                        bool useProductGroupsPerWindowSet = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(type == MullOrientations.Interior ? LinkedObjectsForProductGroupsFlags.WSIDToMullH : LinkedObjectsForProductGroupsFlags.WSIDToMullV, this.UsedProductGroupObjectFilterTypes);
 
                         // Both rule flags stay false when there is no rule set or it is empty. In
                         // that case no product rule can change the filter type computed from
@@ -107,16 +107,16 @@ namespace WeltaRia.Data
 
                             if (type == MullOrientations.Interior)
                             {
-                                applyProductRuleRules = LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.ProductRule_MullInteriorAnswer,
+                                applyProductRuleRules = LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullValueH,
                                                                                                                         this.CentralizedProductFilterRules.UsedFilterTypes);
-                                applyProductRuleRulesPerWindowSet = LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.ProductRule_PerWindowSet_MullInteriorAnswer,
+                                applyProductRuleRulesPerWindowSet = LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullValueAnswerH,
                                                                                                                                this.CentralizedProductFilterRules.UsedFilterTypes);
                             }
                             else
                             {
-                                applyProductRuleRules = LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.ProductRule_MullExteriorAnswer,
+                                applyProductRuleRules = LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullValueV,
                                                                                                                         this.CentralizedProductFilterRules.UsedFilterTypes);
-                                applyProductRuleRulesPerWindowSet = LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.ProductRule_PerWindowSet_MullExteriorAnswer,
+                                applyProductRuleRulesPerWindowSet = LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(LinkedObjectsForProductGroupsFlags.MullValueAnswerV,
                                                                                                                                this.CentralizedProductFilterRules.UsedFilterTypes);
                             }
 
@@ -156,9 +156,9 @@ namespace WeltaRia.Data
                             // float precision are rounded.
                             oNewMullAnswer.FloatValue = (float)dblValue;
 
-                            // Instock acts as the "nothing more specific found" value. The
-                            // per-window-set step below runs only while the type is still Instock.
-                            FilteringTypes objectProductFilterType = FilteringTypes.Instock;
+                            // NotFiltered acts as the "nothing more specific found" value. The
+                            // per-window-set step below runs only while the type is still NotFiltered.
+                            FilteringTypes objectProductFilterType = FilteringTypes.NotFiltered;
                             // ActiveProductGroup is cleared for every new answer; the group helper
                             // may set it during GetObjectFilterType.
                             oNewMullAnswer.ActiveProductGroup = null;
@@ -176,11 +176,11 @@ namespace WeltaRia.Data
 
                             // If the object-to-product group filter type was not found, see if there is a product group list that is specific to this window set. If so,
                             // the window set specific filter type overrides any Mull Answer product group filter type.
-                            if (useProductGroupsPerWindowSet && objectProductFilterType == FilteringTypes.Instock)
+                            if (useProductGroupsPerWindowSet && objectProductFilterType == FilteringTypes.NotFiltered)
                             {
                                 // The per-window-set lookup keys on both WSID and the answer ID.
                                 // Its result replaces the answer-level type only when that type
-                                // was still Instock.
+                                // was still NotFiltered.
                                 oProductGroupKey.SetData(type1Answer, WSID, oNewMullAnswer.ID);
                                 objectProductFilterType = m_oProductGroupHelper.GetObjectFilterType(this.ProductGroups, oProductGroupKey,
                                                                                                     m_gClientID, m_sBizSegmentCode, oNewMullAnswer);
@@ -194,8 +194,8 @@ namespace WeltaRia.Data
                             // result outright, whatever that result was.
                             if (applyProductRuleRules)
                             {
-                                type2Answer = type == MullOrientations.Interior ? LinkedObjectsForProductGroups.ProductRule_MullInteriorAnswer :
-                                                                                  LinkedObjectsForProductGroups.ProductRule_MullExteriorAnswer;
+                                type2Answer = type == MullOrientations.Interior ? LinkedObjectsForProductGroups.MullValueH :
+                                                                                  LinkedObjectsForProductGroups.MullValueV;
 
                                 // The general mull rule key carries no object ID, so every answer
                                 // of this orientation gets the same rule evaluation.
@@ -203,14 +203,14 @@ namespace WeltaRia.Data
                                 objectProductFilterType = ruleSet.DetermineObjectRuleFilterType(oProductGroupKey);
                             }
 
-                            // If the current filter type is Instock or Customizable, see if there are any product rules for product rule per window sets with
+                            // If the current filter type is NotFiltered or ShowedByCentralizedProductRules, see if there are any product rules for product rule per window sets with
                             // product size filter rules.
-                            if ((objectProductFilterType == FilteringTypes.Instock || objectProductFilterType == FilteringTypes.CustomMade) && applyProductRuleRulesPerWindowSet)
+                            if ((objectProductFilterType == FilteringTypes.NotFiltered || objectProductFilterType == FilteringTypes.ShowedByCentralizedProductRules) && applyProductRuleRulesPerWindowSet)
                             {
-                                // Per-window-set rules run only when the type so far is Instock or
-                                // CustomMade. Any other result from the earlier steps is kept.
-                                type2Answer = type == MullOrientations.Interior ? LinkedObjectsForProductGroups.ProductRule_PerWindowSet_MullInteriorAnswer :
-                                                                                  LinkedObjectsForProductGroups.ProductRule_PerWindowSet_MullExteriorAnswer;
+                                // Per-window-set rules run only when the type so far is NotFiltered or
+                                // ShowedByCentralizedProductRules. Any other result from the earlier steps is kept.
+                                type2Answer = type == MullOrientations.Interior ? LinkedObjectsForProductGroups.MullValueAnswerH :
+                                                                                  LinkedObjectsForProductGroups.MullValueAnswerV;
 
                                 // Unlike the general rule, this key includes the answer ID, so the
                                 // result can differ per mull option.
@@ -219,7 +219,7 @@ namespace WeltaRia.Data
                             }
 
                             // The filter type is stored whatever the steps above chose. When no
-                            // filtering applies it stays Instock.
+                            // filtering applies it stays NotFiltered.
                             oNewMullAnswer.FilterType = objectProductFilterType;
 
                             // set whether we can see it or not

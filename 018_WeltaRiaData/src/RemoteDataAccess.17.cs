@@ -104,9 +104,9 @@ namespace WeltaRia.Data
         /// <param name="iSeriesID">NID for a series</param>
         public bool DetermineCPRFForWindowsetOrSeries(int? iWindowSet, int? iSeriesID)
         {
-            // Only the specific-filter result counts as true. Every other FilteringTypes value
+            // Only a removal by the centralized rules counts as true. Every other FilteringTypes value
             // maps to false.
-            return DataAccessStatic.DetermineCPRFForWindowsetOrSeries(iWindowSet, iSeriesID, CentralizedProductFilterRules).Equals(FilteringTypes.TreatAsCentralizedProductFilterSpecific);
+            return DataAccessStatic.DetermineCPRFForWindowsetOrSeries(iWindowSet, iSeriesID, CentralizedProductFilterRules).Equals(FilteringTypes.RemovedByCentralizedProductRules);
         }
 
         /// <summary>

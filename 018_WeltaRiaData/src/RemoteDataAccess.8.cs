@@ -460,7 +460,7 @@ namespace WeltaRia.Data
       using (System.Data.SqlClient.SqlConnection pplusConn = GetSQLConnection())
       {
         return DataAccessStatic.GetGrilleAppQuestions(GAI, WID, WSID, bUseProductGroupDates,
-                                              oKey, pplusConn, this, FilteringTypes.None);
+                                              oKey, pplusConn, this, FilteringTypes.NotFiltered);
       }
     }
 

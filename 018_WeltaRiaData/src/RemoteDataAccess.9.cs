@@ -399,15 +399,15 @@ namespace WeltaRia.Data
                     // This object type is used as the key for the window-set-to-mull filter, and
                     // it depends on the orientation.
                     LinkedObjectsForProductGroups oProductGroupObjectType = eType == MullOrientations.Hmull
-                        ? LinkedObjectsForProductGroups.HMull
-                        : LinkedObjectsForProductGroups.VMull;
+                        ? LinkedObjectsForProductGroups.WSIDToMullH
+                        : LinkedObjectsForProductGroups.WSIDToMullV;
                     bool bCheckProductGroupObjectFilter = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(
                         eType == MullOrientations.Hmull
-                        ? ProductVisibilityJoin.HMull
-                        : ProductVisibilityJoin.VMull,
+                        ? ProductVisibilityJoin.WSIDToMullH
+                        : ProductVisibilityJoin.WSIDToMullV,
                         UsedProductGroupObjectFilterTypes);
                     bool bCheckProductGroupObject = bUseProductGroups && LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(
-                        ProductVisibilityJoin.MullValues,
+                        ProductVisibilityJoin.MullAnswer,
                         UsedProductGroupObjectFilterTypes);
                     bool bCheckCentralRules_EntityToProdGrp = false;
                     bool bCheckCentralRules_EntityAndValueToProdGrp = false;
@@ -421,19 +421,19 @@ namespace WeltaRia.Data
                         if (eType == MullOrientations.Hmull)
                         {
                             bCheckCentralRules_EntityToProdGrp = LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(
-                                ProductVisibilityJoin.CentralHMull,
+                                ProductVisibilityJoin.MullValueH,
                                 this.CentralizedProductFilterRules.UsedFilterTypes);
                             bCheckCentralRules_EntityAndValueToProdGrp = LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(
-                                ProductVisibilityJoin.HMullValue,
+                                ProductVisibilityJoin.MullValueAnswerH,
                                 this.CentralizedProductFilterRules.UsedFilterTypes);
                         }
                         else
                         {
                             bCheckCentralRules_EntityToProdGrp = LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(
-                                ProductVisibilityJoin.CentralVMull,
+                                ProductVisibilityJoin.MullValueV,
                                 this.CentralizedProductFilterRules.UsedFilterTypes);
                             bCheckCentralRules_EntityAndValueToProdGrp = LinkedObjectsForProductGroupStatic.LinkedObjectFilterTypeIsUsed(
-                                ProductVisibilityJoin.VMullValue,
+                                ProductVisibilityJoin.MullValueAnswerV,
                                 this.CentralizedProductFilterRules.UsedFilterTypes);
                         }
 
@@ -474,26 +474,26 @@ namespace WeltaRia.Data
 
                         // The result is reset for each row so that one answer's filter result
                         // never carries over to the next.
-                        eProductGroupObjectType = ProductVisibilityType.ShowObject;
+                        eProductGroupObjectType = ProductVisibilityType.NotFiltered;
                         oAnswer.ActiveProductGroup = null;
 
                         // The order of these checks matters. First the value-level product-group
                         // filter runs. Next the window-set-to-mull filter runs, but only while the
                         // answer is still shown. Then the central entity rule replaces any earlier
                         // result. Finally the entity-and-value rule runs only while the answer is
-                        // ShowObject or Check.
+                        // NotFiltered or ShowedByCentralizedProductRules.
                         if (bCheckProductGroupObject==true)
                         {
 
                             oProductGroupKey.SetData(
-                                LinkedObjectsForProductGroups.MullValues,
+                                LinkedObjectsForProductGroups.MullAnswer,
                                 oAnswer.ID
                                 );
                             eProductGroupObjectType = m_oProductGroupHelper.GetObjectFilterType(ProductGroups, oProductGroupKey, m_gClientID, m_sBizSegmentCode, oAnswer);
 
                         }
 
-                        if (bCheckProductGroupObjectFilter==true && eProductGroupObjectType == ProductVisibilityType.ShowObject)
+                        if (bCheckProductGroupObjectFilter==true && eProductGroupObjectType == ProductVisibilityType.NotFiltered)
                         {
                             oProductGroupKey.SetData(
                                 oProductGroupObjectType,
@@ -507,7 +507,7 @@ namespace WeltaRia.Data
                         // Load Central Rules by Entity without a value. These rules always apply to all values.
                         if (bCheckCentralRules_EntityToProdGrp)
                         {
-                            oProductGroupKey.SetData(eType == MullOrientations.Hmull ? LinkedObjectsForProductGroups.CentralHMull : LinkedObjectsForProductGroups.CentralVMull,
+                            oProductGroupKey.SetData(eType == MullOrientations.Hmull ? LinkedObjectsForProductGroups.MullValueH : LinkedObjectsForProductGroups.MullValueV,
                                 null,
                                 null,
                                 null,
@@ -516,11 +516,11 @@ namespace WeltaRia.Data
                         }
 
                         // Override any object only filtering with and Entity AND Value filter.
-                        if ((eProductGroupObjectType == ProductVisibilityType.ShowObject
-                            || eProductGroupObjectType == ProductVisibilityType.Check)
+                        if ((eProductGroupObjectType == ProductVisibilityType.NotFiltered
+                            || eProductGroupObjectType == ProductVisibilityType.ShowedByCentralizedProductRules)
                             && bCheckCentralRules_EntityAndValueToProdGrp)
                         {
-                            oProductGroupKey.SetData(eType == MullOrientations.Hmull ? LinkedObjectsForProductGroups.HMullValue : LinkedObjectsForProductGroups.VMullValue,
+                            oProductGroupKey.SetData(eType == MullOrientations.Hmull ? LinkedObjectsForProductGroups.MullValueAnswerH : LinkedObjectsForProductGroups.MullValueAnswerV,
                                 null,
                                 oAnswer.ID,
                                 null,

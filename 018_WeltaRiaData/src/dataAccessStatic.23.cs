@@ -386,16 +386,16 @@ namespace WeltaRia.Data
                     "ProductFiltersToWindowSets",
                     "WindowSetID");
 
-                // Centralized rules are applied after the product filters and override them: Show
-                // removes a hidden ID and Hide adds one. Any other filtering type leaves the set
+                // Centralized rules are applied after the product filters and override them: ShowedByCentralizedProductRules
+                // removes a hidden ID and RemovedByCentralizedProductRules adds one. Any other filtering type leaves the set
                 // unchanged.
                 foreach (var record in FilterOutSeriesWindowSeriesByCPFR(connection, localDataProviderType, cpfRuleSet))
                 {
-                    if (filterWindowSets.Contains(record.Key) && record.Value == FilteringTypes.Show)
+                    if (filterWindowSets.Contains(record.Key) && record.Value == FilteringTypes.ShowedByCentralizedProductRules)
                     {
                         filterWindowSets.Remove(record.Key);
                     }
-                    else if (!filterWindowSets.Contains(record.Key) && record.Value == FilteringTypes.Hide)
+                    else if (!filterWindowSets.Contains(record.Key) && record.Value == FilteringTypes.RemovedByCentralizedProductRules)
                     {
                         filterWindowSets.Add(record.Key);
                     }

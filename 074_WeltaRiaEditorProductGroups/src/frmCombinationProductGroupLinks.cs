@@ -608,7 +608,7 @@ namespace WeltaRiaEditor.ProductGroups
                     case LinkedObjectsForProductGroups.WindowSet:
 
                         TreeNode oNewNodeWindows = new TreeNode("Windows");
-                        oNewNodeWindows.Tag = LinkedObjectsForProductGroups.Windows;
+                        oNewNodeWindows.Tag = LinkedObjectsForProductGroups.WSIDtoWID;
                         LoadChildrenNodes(oNewNodeWindows, (clsCombinationLinkObject)oNode.Tag);
                         m_oHaveLoadedChildren.Add(oNewNodeWindows, true);
                         oNode.Nodes.Add(oNewNodeWindows);
@@ -626,26 +626,26 @@ namespace WeltaRiaEditor.ProductGroups
                         oNode.Nodes.Add(oNewNodeLQ);
 
                         TreeNode oNewNodeHM = new TreeNode("Horizontal Mulls");
-                        oNewNodeHM.Tag = LinkedObjectsForProductGroups.HorizontalMull;
+                        oNewNodeHM.Tag = LinkedObjectsForProductGroups.WSIDToMullH;
                         LoadChildrenNodes(oNewNodeHM, (clsCombinationLinkObject)oNode.Tag);
                         m_oHaveLoadedChildren.Add(oNewNodeHM, true);
                         oNode.Nodes.Add(oNewNodeHM);
 
                         oNewNodeHM = new TreeNode("Vertical Mulls");
-                        oNewNodeHM.Tag = LinkedObjectsForProductGroups.VerticalMull;
+                        oNewNodeHM.Tag = LinkedObjectsForProductGroups.WSIDToMullV;
                         LoadChildrenNodes(oNewNodeHM, (clsCombinationLinkObject)oNode.Tag);
                         m_oHaveLoadedChildren.Add(oNewNodeHM, true);
                         oNode.Nodes.Add(oNewNodeHM);
                     
                         oNewNodeHM = new TreeNode("Mull Options");
-                        oNewNodeHM.Tag = LinkedObjectsForProductGroups.MullOptions;
+                        oNewNodeHM.Tag = LinkedObjectsForProductGroups.MullOption;
                         LoadChildrenNodes(oNewNodeHM, (clsCombinationLinkObject)oNode.Tag);
                         m_oHaveLoadedChildren.Add(oNewNodeHM, true);
                         oNode.Nodes.Add(oNewNodeHM);
 
                         break;
 
-                    case LinkedObjectsForProductGroups.MullOptions:
+                    case LinkedObjectsForProductGroups.MullOption:
 
                         // In the category call, oParentObj is the window-set object, so its int ID
                         // is the window set.
@@ -672,7 +672,7 @@ namespace WeltaRiaEditor.ProductGroups
                             string strName = (string) row["DisplayName"];                      
 
                             // Level 2 with an int ID, saved to ObjectID2Int.
-                            clsCombinationLinkObject oMullObj = new clsCombinationLinkObject(oParentObj, 2, nID, strName, LinkedObjectsForProductGroups.MullOptions, -1, -1);
+                            clsCombinationLinkObject oMullObj = new clsCombinationLinkObject(oParentObj, 2, nID, strName, LinkedObjectsForProductGroups.MullOption, -1, -1);
                             TreeNode oNewChildNode = new TreeNode(strName);
                             oNewChildNode.Tag = oMullObj;
                             LoadChildrenNodes(oNewChildNode, oMullObj);
@@ -685,7 +685,7 @@ namespace WeltaRiaEditor.ProductGroups
                     // Horizontal mulls are the MullValues rows with MullOrientation 1 for mulls
                     // joined to the window set. They are Guid-keyed, so they show by name only and
                     // save to ObjectID2Guid.
-                    case LinkedObjectsForProductGroups.HorizontalMull:
+                    case LinkedObjectsForProductGroups.WSIDToMullH:
 
                         nParentObjID = oParentObj.ObjectIDInt; //WS ID
 
@@ -708,7 +708,7 @@ namespace WeltaRiaEditor.ProductGroups
                             Guid guidID = (Guid)row["MullID"];
                             string strName = (string)row["DisplayName"];
 
-                            clsCombinationLinkObject oMullObj = new clsCombinationLinkObject(oParentObj, 2, guidID, strName, LinkedObjectsForProductGroups.HorizontalMull, -1, -1);
+                            clsCombinationLinkObject oMullObj = new clsCombinationLinkObject(oParentObj, 2, guidID, strName, LinkedObjectsForProductGroups.WSIDToMullH, -1, -1);
                             TreeNode oNewChildNode = new TreeNode(strName);
                             oNewChildNode.Tag = oMullObj;
                             LoadChildrenNodes(oNewChildNode, oMullObj);
@@ -718,7 +718,7 @@ namespace WeltaRiaEditor.ProductGroups
                         break;
 
                     // Same query as the horizontal case with MullOrientation 0.
-                    case LinkedObjectsForProductGroups.VerticalMull:
+                    case LinkedObjectsForProductGroups.WSIDToMullV:
 
                         nParentObjID = oParentObj.ObjectIDInt; //WS ID
 
@@ -741,7 +741,7 @@ namespace WeltaRiaEditor.ProductGroups
                             Guid guidID = (Guid)row["MullID"];
                             string strName = (string)row["DisplayName"];
 
-                            clsCombinationLinkObject oMullObj = new clsCombinationLinkObject(oParentObj, 2, guidID, strName, LinkedObjectsForProductGroups.VerticalMull, -1, -1);
+                            clsCombinationLinkObject oMullObj = new clsCombinationLinkObject(oParentObj, 2, guidID, strName, LinkedObjectsForProductGroups.WSIDToMullV, -1, -1);
                             TreeNode oNewChildNode = new TreeNode(strName);
                             oNewChildNode.Tag = oMullObj;
                             LoadChildrenNodes(oNewChildNode, oMullObj);
@@ -919,7 +919,7 @@ namespace WeltaRiaEditor.ProductGroups
 
                         break;
 
-                    case LinkedObjectsForProductGroups.Windows:
+                    case LinkedObjectsForProductGroups.WSIDtoWID:
 
                         // A window object node gets five categories: window dimensions, questions,
                         // grille apps, grille patterns and wrappings. Each gets the window as its
@@ -951,7 +951,7 @@ namespace WeltaRiaEditor.ProductGroups
                             oNode.Nodes.Add(oNewNodeGPat);
 
                             TreeNode oNewNodeWrap = new TreeNode("Wrappings");
-                            oNewNodeWrap.Tag = LinkedObjectsForProductGroups.Wrapping;
+                            oNewNodeWrap.Tag = LinkedObjectsForProductGroups.WSIDtoWIDtoWrapping;
                             LoadChildrenNodes(oNewNodeWrap, (clsCombinationLinkObject)oNode.Tag);
                             m_oHaveLoadedChildren.Add(oNewNodeWrap, true);
                             oNode.Nodes.Add(oNewNodeWrap);
@@ -980,7 +980,7 @@ namespace WeltaRiaEditor.ProductGroups
 
                             // Level 2 with an int ID, saved to ObjectID2Int and shown as "id -
                             // name".
-                            clsCombinationLinkObject oTempObj = new clsCombinationLinkObject(oParentObj, 2, nID, strName, LinkedObjectsForProductGroups.Windows, -1, -1);
+                            clsCombinationLinkObject oTempObj = new clsCombinationLinkObject(oParentObj, 2, nID, strName, LinkedObjectsForProductGroups.WSIDtoWID, -1, -1);
                             TreeNode oNewChildNode = new TreeNode(nID + " - " + strName);
                             oNewChildNode.Tag = oTempObj;
                             LoadChildrenNodes(oNewChildNode, oTempObj);
@@ -1400,7 +1400,7 @@ namespace WeltaRiaEditor.ProductGroups
 
                         break;
 
-                    case LinkedObjectsForProductGroups.Wrapping:
+                    case LinkedObjectsForProductGroups.WSIDtoWIDtoWrapping:
 
                         if (bParentObj)
                         {
@@ -1437,7 +1437,7 @@ namespace WeltaRiaEditor.ProductGroups
                             string strName = row["WrapID"].ToString();
 
                             // Level 3 with an int ID, saved to ObjectID3Int.
-                            clsCombinationLinkObject oTempObj = new clsCombinationLinkObject(oParentObj, 3, nID, strName, LinkedObjectsForProductGroups.Wrapping, -1, -1);
+                            clsCombinationLinkObject oTempObj = new clsCombinationLinkObject(oParentObj, 3, nID, strName, LinkedObjectsForProductGroups.WSIDtoWIDtoWrapping, -1, -1);
                             TreeNode oNewChildNode = new TreeNode(strName);
                             oNewChildNode.Tag = oTempObj;
                             LoadChildrenNodes(oNewChildNode, oTempObj);
@@ -1854,7 +1854,7 @@ namespace WeltaRiaEditor.ProductGroups
 
                     // Window links: ObjectIDInt is the window set and ObjectID2Int the window,
                     // joined to Windows for its name.
-                    case LinkedObjectsForProductGroups.Windows:
+                    case LinkedObjectsForProductGroups.WSIDtoWID:
 
                         strCommand = "SELECT ProductGroupLinks.ObjectIDInt, ProductGroupLinks.ObjectID2Int, ProductGroupLinks.ProductGroupID, ProductGroupLinks.ID, Windows.Name from ProductGroupLinks WITH (NOLOCK) INNER JOIN Windows WITH (NOLOCK) ON Windows.WindowID = ProductGroupLinks.ObjectID2Int WHERE LinkType = @LinkType";
 
@@ -2610,7 +2610,7 @@ namespace WeltaRiaEditor.ProductGroups
 
                         break;
 
-                    case LinkedObjectsForProductGroups.Wrapping:
+                    case LinkedObjectsForProductGroups.WSIDtoWIDtoWrapping:
 
                         // Wrapping links: the join only requires the wrap row to exist. No wrap
                         // name is selected, so ObjectID3Int is also passed as the name column.
@@ -2865,7 +2865,7 @@ namespace WeltaRiaEditor.ProductGroups
                         oDR.Close();
                         break;
 
-                    case LinkedObjectsForProductGroups.HorizontalMull:
+                    case LinkedObjectsForProductGroups.WSIDToMullH:
 
                         // Horizontal and vertical mull links run the same query; only the
                         // @LinkType value separates them.
@@ -2932,7 +2932,7 @@ namespace WeltaRiaEditor.ProductGroups
                         oDR.Close();
                         break;
 
-                    case LinkedObjectsForProductGroups.VerticalMull:
+                    case LinkedObjectsForProductGroups.WSIDToMullV:
 
                         strCommand = "SELECT ProductGroupLinks.ObjectIDInt, ProductGroupLinks.ObjectID2Guid, ProductGroupLinks.ProductGroupID, ProductGroupLinks.ID, MullValues.DisplayName from ProductGroupLinks WITH (NOLOCK) INNER JOIN MullValues WITH (NOLOCK) ON MullValues.MullID = ProductGroupLinks.ObjectID2Guid WHERE LinkType = @LinkType";
 
@@ -2998,7 +2998,7 @@ namespace WeltaRiaEditor.ProductGroups
 
                         break;
 
-                    case LinkedObjectsForProductGroups.MullOptions:
+                    case LinkedObjectsForProductGroups.MullOption:
 
                         // Mull option links: ObjectID2Int is joined to Mulls for the display name.
                         strCommand = "SELECT ProductGroupLinks.ObjectIDInt, ProductGroupLinks.ObjectID2Int, ProductGroupLinks.ProductGroupID, ProductGroupLinks.ID, M.DisplayName FROM ProductGroupLinks WITH (NOLOCK) INNER JOIN Mulls M WITH (NOLOCK) ON M.MullID = ProductGroupLinks.ObjectID2Int WHERE LinkType = @LinkType";
@@ -3407,7 +3407,7 @@ namespace WeltaRiaEditor.ProductGroups
                 case LinkedObjectsForProductGroups.LayoutAnswer:
                     strRetVal = "WindowSet > Layout Question > Layout Answer";
                     break;
-                case LinkedObjectsForProductGroups.Windows:
+                case LinkedObjectsForProductGroups.WSIDtoWID:
                     strRetVal = "WindowSet > Window";
                     break;
                 case LinkedObjectsForProductGroups.GrilleApp:
@@ -3440,7 +3440,7 @@ namespace WeltaRiaEditor.ProductGroups
                 case LinkedObjectsForProductGroups.WindowDimensionAnswer:
                     strRetVal = "WindowSet > Window > Window Dimension > Window Dimension Answer";
                     break;
-                case LinkedObjectsForProductGroups.Wrapping:
+                case LinkedObjectsForProductGroups.WSIDtoWIDtoWrapping:
                     strRetVal = "WindowSet > Window > Wrapping";
                     break;
                 case LinkedObjectsForProductGroups.WrappingQuestion:
@@ -3452,13 +3452,13 @@ namespace WeltaRiaEditor.ProductGroups
                 case LinkedObjectsForProductGroups.WindowSet:
                     strRetVal = "WindowSet";
                     break;
-                case LinkedObjectsForProductGroups.HorizontalMull:
+                case LinkedObjectsForProductGroups.WSIDToMullH:
                     strRetVal = "WindowSet > Mull -> Horizontal";
                     break;
-                case LinkedObjectsForProductGroups.VerticalMull:
+                case LinkedObjectsForProductGroups.WSIDToMullV:
                     strRetVal = "WindowSet > Mull -> Vertical";
                     break;
-                case LinkedObjectsForProductGroups.MullOptions:
+                case LinkedObjectsForProductGroups.MullOption:
                     strRetVal = "WindowSet > Mull Option";
                     break;
                 default:

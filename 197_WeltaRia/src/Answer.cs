@@ -90,7 +90,7 @@ namespace WeltaRia
 			sCustomReportValue = "";
 			stringValue = "";
 			//Just to ensure that we are always initialized.
-			m_eFilteringType = FilteringTypes.None;
+			m_eFilteringType = FilteringTypes.NotFiltered;
             HoverText = string.Empty;
 		}
         /// <summary>
@@ -195,7 +195,7 @@ namespace WeltaRia
 		public bool Visible 
 		{
 			// AvailabilityProductGroup forces the answer visible whatever the stored flag. Any
-			// other non-None filter hides it. For example, visible=true with a different filter
+			// filter other than NotFiltered hides it. For example, visible=true with a different filter
 			// type reads false. The setter stores only the raw flag.
 			get
 			{
@@ -208,7 +208,7 @@ namespace WeltaRia
 				}
 				else
 				{
-					return (visible && (m_eFilteringType == FilteringTypes.None));
+					return (visible && (m_eFilteringType == FilteringTypes.NotFiltered));
 				}
 			}
 			set	{visible = value;}
@@ -482,7 +482,7 @@ namespace WeltaRia
 			sHelpImage = "";
 			sCustomReportValue = "";
 			stringValue = "";
-			m_eFilteringType = FilteringTypes.None;
+			m_eFilteringType = FilteringTypes.NotFiltered;
 		}
 		
 		/// <summary>
@@ -567,7 +567,7 @@ namespace WeltaRia
 		
 		/// <summary>
 		/// Same rule as Answer.Visible: AvailabilityProductGroup forces the answer visible, and any
-		/// other non-None filter hides it.
+		/// filter other than NotFiltered hides it.
 		/// </summary>
 		public bool Visible 
 		{
@@ -581,7 +581,7 @@ namespace WeltaRia
 				}
 				else
 				{
-					return (visible && (m_eFilteringType == FilteringTypes.None));
+					return (visible && (m_eFilteringType == FilteringTypes.NotFiltered));
 				}
 			}
 			set	{visible = value;}

@@ -70,7 +70,7 @@ namespace WeltaRia
 			iQuestionOrder = 0;
 			m_eStopType = StopTypeEnum.None;
 			m_eUnansweredStopType = StopTypeEnum.None;
-			m_eFilterType = FilteringTypes.None;
+			m_eFilterType = FilteringTypes.NotFiltered;
 			m_PreserveOnTransform = false;
 			m_sCommonDescriptor = backendname;
 			m_bRequireAllUnitsInWindowSetSelected = false;
@@ -1293,7 +1293,7 @@ namespace WeltaRia
 		}
 
 		/// <summary>
-		/// Any filter type other than None or CategoryGroup forces NeverDisplay, whatever value is
+		/// Any filter type other than NotFiltered or CategoryGroup forces NeverDisplay, whatever value is
 		/// stored.
 		/// </summary>
 		public CommonLogicValues CommonLogicValue
@@ -1301,7 +1301,7 @@ namespace WeltaRia
 			get
 			{
 				CommonLogicValues lRetVal = commonlogicvalue;
-				if (m_eFilterType != FilteringTypes.None
+				if (m_eFilterType != FilteringTypes.NotFiltered
 					&& m_eFilterType != FilteringTypes.CategoryGroup
 				   )
 				{
@@ -1594,7 +1594,7 @@ namespace WeltaRia
 				else
 				{
 					return this.visible &&
-						   (m_eFilterType == FilteringTypes.None);
+						   (m_eFilterType == FilteringTypes.NotFiltered);
 				}
 			}
 			set
@@ -1782,7 +1782,7 @@ namespace WeltaRia
 		bool bExcludeFromHash = false;
 		StopTypeEnum m_eStopType = StopTypeEnum.None;
 		StopTypeEnum m_eUnansweredStopType = StopTypeEnum.None;
-		FilteringTypes m_eFilterType = FilteringTypes.None;
+		FilteringTypes m_eFilterType = FilteringTypes.NotFiltered;
 		bool m_PreserveOnTransform = false;
 		AnsweredBy answeredBy;
 

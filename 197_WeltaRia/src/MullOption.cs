@@ -58,8 +58,8 @@ namespace WeltaRia
             // If the filter type is not formula filtered, then return normally.
             else
             {
-                // Any other filter type than NonFiltered hides the option regardless of Visible.
-                return Visible && (FilterType == FilteringTypes.NonFiltered);
+                // Any other filter type than NotFiltered hides the option regardless of Visible.
+                return Visible && (FilterType == FilteringTypes.NotFiltered);
             }
 
         }

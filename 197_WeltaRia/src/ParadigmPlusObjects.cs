@@ -373,7 +373,7 @@ namespace WeltaRia
                 m_iID = 2;
             StopType = default(StopTypeEnum);
             UnansweredStopType = default(StopTypeEnum);
-            m_eFilterType = FilteringTypes.None;
+            m_eFilterType = FilteringTypes.NotFiltered;
         }
 
         public object Clone()
@@ -431,13 +431,13 @@ namespace WeltaRia
             {
                 // HideOnePlus makes the question report visible whatever the stored flag is, so
                 // HideAllQuestions has no visible effect on such a question. Any other filter type
-                // except None makes it report hidden, even when the flag is true.
+                // except NotFiltered makes it report hidden, even when the flag is true.
                 if (FilterType == FilteringTypes.HideOnePlus)
                     return true;
 
                 // The stored flag counts only when no filter is set. Setting Visible to true can
                 // therefore still read back false.
-                return m_bVisible && FilterType == FilteringTypes.None;
+                return m_bVisible && FilterType == FilteringTypes.NotFiltered;
             }
             // Only the stored flag is written. What the getter returns also depends on FilterType,
             // so a value written here may not read back the same.

@@ -120,7 +120,7 @@ namespace WeltaRia
             m_eStopType = StopTypeEnum.None;
             m_eUnansweredStopType = StopTypeEnum.None;
 
-            m_eFilterType = FilteringTypes.None;
+            m_eFilterType = FilteringTypes.NotFiltered;
             m_PreserveOnTransform = false;
 
             // At this point backendname is still null, so the descriptor starts out null until
@@ -1019,7 +1019,7 @@ namespace WeltaRia
         }
 
         /// <summary>
-        /// Any filter type other than None or Expression forces NeverDisplay, whatever value was
+        /// Any filter type other than NotFiltered or Expression forces NeverDisplay, whatever value was
         /// stored. The stored value is still kept and comes back once the filter is cleared.
         /// </summary>
         public CommonLogicValues CommonLogicValue
@@ -1028,7 +1028,7 @@ namespace WeltaRia
             {
                 CommonLogicValues CLV = commonlogicvalue;
                 // Do not let a filtered question display
-                if(FilterType != FilteringTypes.None && FilterType != FilteringTypes.Expression)
+                if(FilterType != FilteringTypes.NotFiltered && FilterType != FilteringTypes.Expression)
                 {
                     CLV = CommonLogicValues.NeverDisplay;
                 }
@@ -1254,7 +1254,7 @@ namespace WeltaRia
 
         /// <summary>
         /// A FilterType of Expression always reports visible and ignores the stored flag. Any other
-        /// filter type other than None always reports hidden. Only an unfiltered question uses the
+        /// filter type other than NotFiltered always reports hidden. Only an unfiltered question uses the
         /// stored visible flag.
         /// </summary>
         public bool Visible
@@ -1271,7 +1271,7 @@ namespace WeltaRia
                 }
                 else
                 {
-                    return (visible && m_eFilterType == FilteringTypes.None);
+                    return (visible && m_eFilterType == FilteringTypes.NotFiltered);
                 }
             }
             set { visible = value; }

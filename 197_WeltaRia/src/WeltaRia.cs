@@ -1211,7 +1211,7 @@ namespace WeltaRia
             locked = false;
             commonLocked = CommonLock.Unlocked;
             bSyncWhenStacking = true;
-            m_eFilterType = FilteringTypes.NoImpact;
+            m_eFilterType = FilteringTypes.NotFiltered;
             // backendname is still null at this point, so the descriptor starts null until
             // BackendName is set.
             m_sCommonDescriptor = this.backendname;
@@ -1287,7 +1287,7 @@ namespace WeltaRia
                     return true;
                 }
 
-                return visible && (m_eFilterType == FilteringTypes.NoImpact);
+                return visible && (m_eFilterType == FilteringTypes.NotFiltered);
             }
             set
             {

@@ -1039,7 +1039,7 @@ namespace ZALDETIA.AdministrativeUI
 						throw new InvalidImportDataException(m_sActionType);
 					}
 
-					if (oImportRule.TargetType == LinkedObjectsForProductGroups.NoTarget) {
+					if (oImportRule.TargetType == LinkedObjectsForProductGroups.None) {
 						throw new InvalidImportDataException(m_sTargetType);
 					}
 

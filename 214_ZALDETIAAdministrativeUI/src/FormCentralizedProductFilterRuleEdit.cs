@@ -318,9 +318,9 @@ namespace ZALDETIA.AdministrativeUI
                     break;
                 //mull question and answer
                 case LinkedObjectsForProductGroups.NotVisibleMullHOptionAnswer:
-                case LinkedObjectsForProductGroups.MullHOptionAnswer:
+                case LinkedObjectsForProductGroups.MullOptionAnswerH:
                 case LinkedObjectsForProductGroups.NotVisibleMullVOptionAnswer:
-                case LinkedObjectsForProductGroups.MullVOptionAnswer:
+                case LinkedObjectsForProductGroups.MullOptionAnswerV:
                     pnlQuestionGroup.Visible = false;
                     pnlQuestion.Visible = true;
                     pnlAnswer.Visible = true;
@@ -333,8 +333,8 @@ namespace ZALDETIA.AdministrativeUI
                         MessageBox.Show(this, AdministrativeUIresources.Strings.MullValueNoLongerExistsInTheCatalog, this.Text);
                     break;
                 //mull question and answer
-                case LinkedObjectsForProductGroups.MullHOption:
-                case LinkedObjectsForProductGroups.MullVOption:
+                case LinkedObjectsForProductGroups.MullOptionH:
+                case LinkedObjectsForProductGroups.MullOptionV:
                 case LinkedObjectsForProductGroups.NotVisibleMullHOption:
                 case LinkedObjectsForProductGroups.NotVisibleMullVOption:
                     pnlQuestionGroup.Visible = false;
@@ -960,19 +960,19 @@ namespace ZALDETIA.AdministrativeUI
         private void SetSelectedMullQuestion(LinkedObjectsForProductGroups eType)
         {
             if (eType == LinkedObjectsForProductGroups.NotVisibleMullHOption || 
-                eType == LinkedObjectsForProductGroups.MullHOption)            
+                eType == LinkedObjectsForProductGroups.MullOptionH)            
                 cboQuestion.SelectedItem = oMullQuestions[0];
 
             if (eType == LinkedObjectsForProductGroups.NotVisibleMullHOptionAnswer || 
-                eType == LinkedObjectsForProductGroups.MullHOptionAnswer)            
+                eType == LinkedObjectsForProductGroups.MullOptionAnswerH)            
                 cboQuestion.SelectedItem = oMullQuestions[1];
 
             if (eType == LinkedObjectsForProductGroups.NotVisibleMullVOption ||
-                eType == LinkedObjectsForProductGroups.MullVOption)            
+                eType == LinkedObjectsForProductGroups.MullOptionV)            
                 cboQuestion.SelectedItem = oMullQuestions[2];
 
             if (eType == LinkedObjectsForProductGroups.NotVisibleMullVOptionAnswer || 
-                eType == LinkedObjectsForProductGroups.MullVOptionAnswer)            
+                eType == LinkedObjectsForProductGroups.MullOptionAnswerV)            
                 cboQuestion.SelectedItem = oMullQuestions[3];            
         }
 
@@ -1304,27 +1304,27 @@ namespace ZALDETIA.AdministrativeUI
             {
                 case MullQuestion.MullOptionH: //option level
                     oRule.TargetType = oRule.ObjectIDInt2 == null ? LinkedObjectsForProductGroups.NotVisibleMullHOption :
-                        LinkedObjectsForProductGroups.MullHOption;
+                        LinkedObjectsForProductGroups.MullOptionH;
                     sActionDescription = string.IsNullOrEmpty(sAnswerName) ? string.Format(AdministrativeUIresources.Strings.HideMullOption, sActionType) :
                                                                              string.Format(AdministrativeUIresources.Strings.HideMullOptionAnswer, sAnswerName, sActionType);
                     break;
 
                 case MullQuestion.MullOptionV:                    
                     oRule.TargetType = oRule.ObjectIDInt2 == null ? LinkedObjectsForProductGroups.NotVisibleMullVOption :
-                        LinkedObjectsForProductGroups.MullVOption;
+                        LinkedObjectsForProductGroups.MullOptionV;
                     sActionDescription = string.IsNullOrEmpty(sAnswerName) ? string.Format(AdministrativeUIresources.Strings.HideMullOption, sActionType) :
                                                                              string.Format(AdministrativeUIresources.Strings.HideMullOptionAnswer, sAnswerName, sActionType);
                     break;
 
                 case MullQuestion.MullValueH:
                     oRule.TargetType = oRule.ObjectIDGuid2 == null ? LinkedObjectsForProductGroups.NotVisibleMullHOptionAnswer :
-                        LinkedObjectsForProductGroups.MullHOptionAnswer;
+                        LinkedObjectsForProductGroups.MullOptionAnswerH;
                     sActionDescription = string.IsNullOrEmpty(sAnswerName) ? string.Format(AdministrativeUIresources.Strings.HideMullValue ,sActionType) :
                                                                              string.Format(AdministrativeUIresources.Strings.HideMullValueAnswer, sAnswerName, sActionType);                    
                     break;
                 case MullQuestion.MullValueV:
                     oRule.TargetType = oRule.ObjectIDGuid2 == null ? LinkedObjectsForProductGroups.NotVisibleMullVOptionAnswer :
-                        LinkedObjectsForProductGroups.MullVOptionAnswer;
+                        LinkedObjectsForProductGroups.MullOptionAnswerV;
                     sActionDescription = string.IsNullOrEmpty(sAnswerName) ? string.Format(AdministrativeUIresources.Strings.HideMullValue, sActionType) :
                                                                              string.Format(AdministrativeUIresources.Strings.HideMullValueAnswer, sAnswerName, sActionType);                    
                     break;
