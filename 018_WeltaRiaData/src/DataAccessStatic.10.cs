@@ -31,9 +31,9 @@ namespace WeltaRia.Data
 			// reads further down must use the same version checks, or the reader will ask for a
 			// column that was never selected.
 			string strSQL = "SELECT questions.*, questiongroups.groupname, QuestionGroups.backendname as groupbackendname, WindowsToQuestions.DefinesStandard, QuestionGroups.GroupOrder, DefaultAnswer";
-			if (SchemaVersion >= DBSchemaVersions.SchemaVersion_1_5)
+			if (SchemaVersion >= DBSchemaVersions.DefaultExpandedState)
 				strSQL += ", QuestionGroups.DefaultExpandedState";
-			if (SchemaVersion >= DBSchemaVersions.SchemaVersion_RMW_14_3)
+			if (SchemaVersion >= DBSchemaVersions.GrilleQuestionMarketingText)
 				strSQL += ", QuestionGroups.InfoLinkURL as QuestionGroupInfoLinkURL, QuestionGroups.InfoLinkIconURL as QuestionGroupInfoLinkIconURL, QuestionGroups.InfoLinkToolTipMessage as QuestionGroupInfoLinkToolTipMessage";
 
 			strSQL += " FROM (QuestionGroups";
@@ -74,15 +74,15 @@ namespace WeltaRia.Data
 							group.BackendName = (string) reader["groupbackendname"];
 							group.GroupOrder = Convert.ToInt32(reader["GroupOrder"]);
                             
-							if (SchemaVersion >= DBSchemaVersions.SchemaVersion_1_5)
+							if (SchemaVersion >= DBSchemaVersions.DefaultExpandedState)
                             {
                                 if (reader["DefaultExpandedState"] != System.DBNull.Value)
                                     group.CurrentState = (ExpandedState)Convert.ToInt32(reader["DefaultExpandedState"]);
 								//Info LinK URLS
-                                if (SchemaVersion >= DBSchemaVersions.SchemaVersion_RMW_14_3)
+                                if (SchemaVersion >= DBSchemaVersions.GrilleQuestionMarketingText)
                                 {
-                                    // These aliased group columns are only selected from RMW_14_3
-                                    // on. This check sits inside the 1_5 block, so both versions
+                                    // These aliased group columns are only selected from GrilleQuestionMarketingText
+                                    // on. This check sits inside the DefaultExpandedState block, so both versions
                                     // must be reached.
                                     if (reader["QuestionGroupInfoLinkURL"] != System.DBNull.Value)
                                         group.InfoLinkURL = Translate(reader["QuestionGroupInfoLinkURL"].ToString(),
@@ -131,7 +131,7 @@ namespace WeltaRia.Data
 							question.DefaultAnswer = Convert.ToString(defaultAnswerVal);
 						}
                         //Info Link URLS
-                        if (SchemaVersion >= DBSchemaVersions.SchemaVersion_RMW_14_3)
+                        if (SchemaVersion >= DBSchemaVersions.GrilleQuestionMarketingText)
                         {
                             // The question-level InfoLink columns are not named in the SELECT.
                             // They come from questions.*, so they exist only when the Questions
@@ -178,7 +178,7 @@ namespace WeltaRia.Data
 						catch
 						{ }
 
-						if (SchemaVersion >= DBSchemaVersions.SchemaVersion_1_3)
+						if (SchemaVersion >= DBSchemaVersions.IncludeInAttributeDisplay)
 						{
 							defaultAnswerVal = reader["IncludeInAttributeDisplay"];
 							if (defaultAnswerVal != System.DBNull.Value)
@@ -186,7 +186,7 @@ namespace WeltaRia.Data
 								question.IncludeInAttributeDisplay = Convert.ToBoolean(defaultAnswerVal);
 							}
 						}
-						if (SchemaVersion >= DBSchemaVersions.SchemaVersion_1_6)
+						if (SchemaVersion >= DBSchemaVersions.ConsistencyChecks)
 						{
 							defaultAnswerVal = reader["ConsistencyCheck"];
 							if (defaultAnswerVal != System.DBNull.Value)
@@ -200,7 +200,7 @@ namespace WeltaRia.Data
 							}
 						}
 
-						if (SchemaVersion >= DBSchemaVersions.SchemaVersion_2012_1_2)
+						if (SchemaVersion >= DBSchemaVersions.PKTransformations)
 						{
 							defaultAnswerVal = reader["PreserveOnTransform"];
 							if (defaultAnswerVal != System.DBNull.Value)
@@ -224,7 +224,7 @@ namespace WeltaRia.Data
                         if (SchemaVersion >= DBSchemaVersions.SchemaVersion_1_10 && reader["RequireAllUnitsInWindowSetSelected"] != System.DBNull.Value)
                             question.RequireAllUnitsInWindowSetSelected = Convert.ToBoolean(reader["RequireAllUnitsInWindowSetSelected"]);
 
-                        if (SchemaVersion >= DBSchemaVersions.SchemaVersion_RMW_PK370_2020_2_0 && reader["AllowDrawingPreview"] != System.DBNull.Value)
+                        if (SchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering && reader["AllowDrawingPreview"] != System.DBNull.Value)
                             question.AllowDrawingPreview = Convert.ToBoolean(reader["AllowDrawingPreview"]);
 
 						group.Questions.Add(question);
@@ -317,15 +317,15 @@ namespace WeltaRia.Data
 			QuestionList layoutQuestions = new QuestionList();
 
 			string strSQL = "SELECT LayoutQuestions.QuestionID,LayoutQuestions.Visible,LayoutQuestions.DisplayName,LayoutQuestions.QuestionType,LayoutQuestions.uomConversion,LayoutQuestions.CallQuestionChangeLogic,LayoutQuestions.QuestionOrder,layoutquestions.layoutquestiontype,LayoutQuestions.backendname,LayOutQuestions.questionorder,WindowSetsToLayoutQuestions.DefaultAnswer";
-			if (SchemaVersion >= DBSchemaVersions.SchemaVersion_1_3)
+			if (SchemaVersion >= DBSchemaVersions.IncludeInAttributeDisplay)
 				strSQL += ",IncludeInAttributeDisplay";
 
-			if (SchemaVersion >= DBSchemaVersions.SchemaVersion_1_6)
+			if (SchemaVersion >= DBSchemaVersions.ConsistencyChecks)
 				strSQL += ",ConsistencyCheck,ConsistencyCheckLockedForExternal";
 
-			// The InfoLink columns are selected only from PK370_2020_2_0 on. The read at
+			// The InfoLink columns are selected only from schema 66 on. The read at
 			// AddInfoLinks below uses the same check.
-			if (SchemaVersion >= DBSchemaVersions.SchemaVersion_RMW_PK370_2020_2_0)
+			if (SchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
 				strSQL += AddInfoLinksSelect("LayoutQuestions");
 
 			strSQL += " FROM LayoutQuestions ";
@@ -359,13 +359,13 @@ namespace WeltaRia.Data
 						question.DefaultVisible = visible;						
 						question.LayoutQuestionType = (LayoutQuestionTypes) Convert.ToInt32(reader["LayoutQuestionType"]);
 						question.BackendName = (string) reader["BackendName"];
-						if (SchemaVersion >= DBSchemaVersions.SchemaVersion_RMW_PK370_2020_2_0)
+						if (SchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
 							AddInfoLinks("LayoutQuestions", question, reader, TranslationTables.LayoutQuestions, question.QuestionID.ToString(), EnableTranslator, Translator);
 
-						if (SchemaVersion >= DBSchemaVersions.SchemaVersion_1_3 && reader["IncludeInAttributeDisplay"] != System.DBNull.Value)
+						if (SchemaVersion >= DBSchemaVersions.IncludeInAttributeDisplay && reader["IncludeInAttributeDisplay"] != System.DBNull.Value)
 							question.IncludeInAttributeDisplay = Convert.ToBoolean(reader["IncludeInAttributeDisplay"]);
 
-						if (SchemaVersion >= DBSchemaVersions.SchemaVersion_1_6)
+						if (SchemaVersion >= DBSchemaVersions.ConsistencyChecks)
 						{
 							if (reader["ConsistencyCheck"] != System.DBNull.Value)
 								question.CheckConsistency = Convert.ToBoolean(reader["ConsistencyCheck"]);
@@ -415,9 +415,9 @@ namespace WeltaRia.Data
 				if (remote)
 				{
 					command.CommandType = System.Data.CommandType.StoredProcedure;
-					// The check is strictly greater than 1_5. Version 1_5 itself still uses the
-					// sp_ procedure name.
-					if (schemaVersion > DBSchemaVersions.SchemaVersion_1_5)
+					// From NonSP (16) on the procedure has no sp_ prefix; DefaultExpandedState (15) itself
+					// still uses the sp_ procedure name.
+					if (schemaVersion >= DBSchemaVersions.NonSP)
 						command.CommandText = "GetWindowSetSystemSettings";
 					else
 						command.CommandText = "sp_GetWindowSetSystemSettings";
@@ -555,8 +555,8 @@ namespace WeltaRia.Data
 		private static bool HasTreeTagColumn(OnDemandConnection connection, DBSchemaVersions schemaVersion, DataProviderType? localDataProviderType)
 		{
 			bool hasTagCol = true;
-			// Only schemas up to 1_3 are probed. Newer schemas are assumed to have the Tag column.
-			if (schemaVersion <= DBSchemaVersions.SchemaVersion_1_3)
+			// Only schemas up to 3 are probed. Newer schemas are assumed to have the Tag column.
+			if (schemaVersion <= DBSchemaVersions.IncludeInAttributeDisplay)
 			{
 				//See if the tree table has a tag column. Not sure why we need to do this, the tag column was added to the records in version 1.3
 				using (IDbCommand cmdCheckTag = connection.Connection.CreateCommand())

@@ -45,13 +45,13 @@ namespace WeltaRia.Data
 				() =>
 				{
 					bool useTags = HasTreeTagColumn(connection, schemaVersion, providerType);
-					bool useTokenIDs = schemaVersion >= DBSchemaVersions.Add_4_0_Token_ID;
-					bool includeImageLocation = schemaVersion >= DBSchemaVersions.Add_36_0_ImageLocation;
-					bool includeQuestionName = schemaVersion >= DBSchemaVersions.ADD_48_0_QuestionName;
+					bool useTokenIDs = schemaVersion >= DBSchemaVersions.TreeTokens;
+					bool includeImageLocation = schemaVersion >= DBSchemaVersions.QuickCodeAddEditStoredProcedure;
+					bool includeQuestionName = schemaVersion >= DBSchemaVersions.MullHelpImages;
 					// ShortInfo and LongInfo are read only on SQL Server with the Unicode schema.
 					// Other providers leave them unset even when the columns exist.
-					bool supportA30Info = DataAccessExtensions.IsSqlServer(providerType) && schemaVersion >= DBSchemaVersions.ADD_24_0_Unicode;
-					bool includeInfoLinks = schemaVersion >= DBSchemaVersions.ADD_67_0_ProductTreeInfoLinkEnhancements;
+					bool supportA30Info = DataAccessExtensions.IsSqlServer(providerType) && schemaVersion >= DBSchemaVersions.Boneyard;
+					bool includeInfoLinks = schemaVersion >= DBSchemaVersions.WindowsetCallSizes;
 					var sql = new StringBuilder();
 					sql.Append("select ID, Parent, Name, TreeOrder, Icon");
 
@@ -151,7 +151,7 @@ namespace WeltaRia.Data
 											record.QuestionName = value.ToString();
 											// QuestionName is translated only from schema 49 on.
 											// Older schemas keep the raw text.
-											if (schemaVersion >= DBSchemaVersions.ADD_49_0_QuestionName_Title)
+											if (schemaVersion >= DBSchemaVersions.ProductSelectionSectionTranslations)
 												record.QuestionName = Translate(record.QuestionName, TranslationTables.Tree, nodeID, "QuestionName", enableTranslator, translator);
 										}
 
@@ -341,7 +341,7 @@ namespace WeltaRia.Data
 		{
 			// Schemas older than 3.9 and the empty client get an empty list without touching the
 			// database or the cache.
-			if (schemaVersion < DBSchemaVersions.Schema_3_9 || clientID == Guid.Empty)
+			if (schemaVersion < DBSchemaVersions.EntryDoorTemplates || clientID == Guid.Empty)
 				return new List<AlternateDescriptions>();
 
 			// The key depends only on the client, because the alternate names are not translated.
@@ -395,7 +395,7 @@ namespace WeltaRia.Data
 		{
 			// A return of 0 means no token, whether the name is empty, the schema predates tokens
 			// or no row matches. A name that is not found is also cached as 0.
-			if (string.IsNullOrEmpty(tokenNodeName) || schemaVersion < DBSchemaVersions.Add_4_0_Token_ID)
+			if (string.IsNullOrEmpty(tokenNodeName) || schemaVersion < DBSchemaVersions.TreeTokens)
 				return 0;
 
 			string key = string.Join(KeySeparator, "TokenNodeID", tokenNodeName);
@@ -418,7 +418,7 @@ namespace WeltaRia.Data
 		internal static string GetTokenNodeName(int tokenNodeID, OnDemandConnection connection, DBSchemaVersions schemaVersion, DataProviderType? providerType, FENMEROObjectCache cache, DataAccessCacheTimeToLiveSettings cacheSettings)
 		{
 			// An empty string means no name, for non-positive IDs, old schemas or a missing row.
-			if (tokenNodeID <= 0 || schemaVersion < DBSchemaVersions.Add_4_0_Token_ID)
+			if (tokenNodeID <= 0 || schemaVersion < DBSchemaVersions.TreeTokens)
 				return string.Empty;
 
 			string key = string.Join(KeySeparator, "TokenNodeName", tokenNodeID);
@@ -442,7 +442,7 @@ namespace WeltaRia.Data
 		#region Marketing Text
 		public static List<string> LoadMarketingTextForTreeNode(int nodeID, InTreeTypes nodeType, OnDemandConnection connection, DBSchemaVersions schemaVersion, bool enableMarketingText, bool enableTranslator, Translator translator, FENMEROObjectCache cache, DataAccessCacheTimeToLiveSettings cacheSettings)
 		{
-			if (schemaVersion >= DBSchemaVersions.Schema_5_0_2_0 && enableMarketingText)
+			if (schemaVersion >= DBSchemaVersions.MarketingText && enableMarketingText)
 			{
 				// The key combines node, node type and locale, since the texts are cached after
 				// translation.
@@ -484,7 +484,7 @@ namespace WeltaRia.Data
 		{
 			// Before schema 36 no quick-code lookup is done and the included set is left
 			// unchanged.
-			if (schemaVersion < DBSchemaVersions.Add_36_0_ImageLocation)
+			if (schemaVersion < DBSchemaVersions.QuickCodeAddEditStoredProcedure)
 				return;
 
 			// This query does not depend on locale or client, so a single cache key serves every
@@ -642,11 +642,11 @@ namespace WeltaRia.Data
 		{
 			TreeNodeList allNodes = new TreeNodeList();
 			// Load Product Category TreeNodes
-			if (schemaVersion >= DBSchemaVersions.Add_50_0_RetailProductCatalog)
+			if (schemaVersion >= DBSchemaVersions.GrilleQuestionStopTypes)
 			{
 				string sql = "SELECT CategoryID, DisplayName, ImageLocation FROM RetailProductCategories ";
 				sql += "order by ";
-				if (schemaVersion >= DBSchemaVersions.Add_90_0_RPCDisplayOrder)
+				if (schemaVersion >= DBSchemaVersions.ProductNodeReOrder)
 				{
 					// Negating DisplayOrder and sorting descending puts rows with a DisplayOrder
 					// first in ascending order, then rows with a null DisplayOrder, since the

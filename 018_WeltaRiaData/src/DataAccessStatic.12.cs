@@ -29,7 +29,7 @@ namespace WeltaRia.Data
             var dictionary = new Dictionary<int, List<RetailProductCategoryMapping>>(); 
             // Schemas older than version 66 have no WindowSetsToRetailProductCategories table, so
             // an empty map is returned instead of running the join.
-            if (schemaVersion < DBSchemaVersions.DBVersion66)
+            if (schemaVersion < DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
             {
                 return dictionary;
             }
@@ -91,7 +91,7 @@ namespace WeltaRia.Data
                 sql += "where TreeID = 0 ";
                 // The WindowSetID filter is only applied from schema 68 onward. Older schemas
                 // count every root window set.
-                if (dbSchema >= DBSchemaVersions.DBVersion68 && lFilteredWindowsCache.Count > 0)
+                if (dbSchema >= DBSchemaVersions.ProductFilters && lFilteredWindowsCache.Count > 0)
                 {
                     sql = sql + " And WindowSetID not in (" + lFilteredWindows + ")";
                 }
@@ -100,7 +100,7 @@ namespace WeltaRia.Data
                 sql += "UNION ALL ";
                 sql += "SELECT COUNT(TreeID) FROM QuickCode ";
                 sql += "where TreeID = 0 ";
-                if (dbSchema >= DBSchemaVersions.DBVersion68 && lFilteredWindowsCache.Count > 0)
+                if (dbSchema >= DBSchemaVersions.ProductFilters && lFilteredWindowsCache.Count > 0)
                 {
                     sql = sql + " And WindowSetID not in (" + lFilteredWindows + ")";
                 }
@@ -286,7 +286,7 @@ namespace WeltaRia.Data
             }
 
             // Info link columns exist only from schema 66, and are read only then.
-            if (dbSchema >= DBSchemaVersions.DBVersion66)
+            if (dbSchema >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
             {
                 sql.Append(AddInfoLinksSelect());
             }
@@ -306,7 +306,7 @@ namespace WeltaRia.Data
                         var img = new CachedWindowSetImage();
                         img.WindowSetID = Convert.ToInt32(reader["WindowSetID"]);
 
-                        if (dbSchema >= DBSchemaVersions.DBVersion66)
+                        if (dbSchema >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
                         {
                             AddInfoLinks(img, reader, TranslationTables.WindowSets,
                                 img.WindowSetID.ToString(), enableTranslator, translator);

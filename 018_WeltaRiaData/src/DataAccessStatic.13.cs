@@ -102,14 +102,14 @@ namespace WeltaRia.Data
 
             //load DL 4.00 minor and above std quick codes
             sb.Length = 0;
-            // The column list grows with the schema version: Description from v6_30_02, and the
+            // The column list grows with the schema version: Description from GrilleStandardization, and the
             // four tree columns only when both gates pass. The reads further down must use the
             // same gates, or they will ask for columns the query never selected.
             sb.Append("select id,code,stopatlayout,Windowsetid,numberwide");
-            if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.v6_30_02)
+            if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.GrilleStandardization)
             {
                 sb.Append(",Description");
-                if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.v7_10_01)
+                if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.PublishVersion)
                 {
                     sb.Append(",TreeID,TreeOrder,ProductTreeImageLocation,ProductTreeDisplayName");
                 }
@@ -143,13 +143,13 @@ namespace WeltaRia.Data
                             qc.NumberWide = Convert.ToInt32(rdr["NumberWide"]);
                             // These gates must stay identical to the ones used to build the select
                             // list above.
-                            if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.v6_30_02)
+                            if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.GrilleStandardization)
                             {
                                 if (rdr["Description"] != DBNull.Value)
                                 {
                                     qc.Description = rdr["Description"].ToString();
                                 }
-                                if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.v7_10_01)
+                                if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.PublishVersion)
                                 {
                                     if (rdr["TreeID"] != DBNull.Value)
                                     {
@@ -179,11 +179,11 @@ namespace WeltaRia.Data
             }
 
             //load DL 6.30 and above Fully qualified window quick codes
-            if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.v6_30_02)
+            if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.GrilleStandardization)
             {
                 sb.Length = 0;
                 sb.Append("select Id,QuickCode,Description");
-                if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.v7_10_01)
+                if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.PublishVersion)
                 {
                     sb.Append(",TreeID,TreeOrder,ProductTreeImageLocation,ProductTreeDisplayName");
                 }
@@ -212,7 +212,7 @@ namespace WeltaRia.Data
                             {
                                 qc.Description = rdr["Description"].ToString();
                             }
-                            if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.v7_10_01)
+                            if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.PublishVersion)
                             {
                                 if (rdr["TreeID"] != DBNull.Value)
                                 {
@@ -431,11 +431,11 @@ namespace WeltaRia.Data
                                 // The extra columns are read only when the schema version includes
                                 // them; reading them on an older schema would fail on the missing
                                 // column.
-                                if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.v10_40_00 && rdr["ProfileSeriesBackendName"] != DBNull.Value)
+                                if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.Profiles && rdr["ProfileSeriesBackendName"] != DBNull.Value)
                                 {
                                     wtc.ProfileSeriesBackendName = (string)rdr["ProfileSeriesBackendName"];
                                 }
-                                if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.v10_50_01 && rdr["ImageLocation"] != DBNull.Value)//new software with optional image location column
+                                if (dataAccess.CurrentSchemaVersion >= DBSchemaVersions.SeriesImageLocation && rdr["ImageLocation"] != DBNull.Value)//new software with optional image location column
                                 {
                                     wtc.SeriesImagePath = (string)rdr["ImageLocation"];
                                 }
@@ -531,7 +531,7 @@ namespace WeltaRia.Data
             // so callers can tell "no filter" apart from a filter.
             HashSet<int> wsFilter = null;
             //first 9.80.4 and above get the Window Set Filter if there is one
-            if (schemaVersion >= DBSchemaVersions.v9_80_04)
+            if (schemaVersion >= DBSchemaVersions.TouchQuoteCatalogWindowsetFilteringSupport)
             {
                 using (IDbCommand cmd = connection.CreateCommand())
                 {
@@ -568,7 +568,7 @@ namespace WeltaRia.Data
         internal static string GetImportMapping(IDbConnection connection, DBSchemaVersions schemaVersion)
         {
             //get the Import Mapping.  We are guaranteed one and only one at this point.
-            if (schemaVersion >= DBSchemaVersions.v10_50_05)
+            if (schemaVersion >= DBSchemaVersions.ImportMapping)
             {
                 using (IDbCommand cmd = connection.CreateCommand())
                 {
@@ -592,7 +592,7 @@ namespace WeltaRia.Data
         /// <returns></returns>
         internal static int? GetTouchQuoteProductIdFromWSID(IDbConnection connection, int wsid, DBSchemaVersions schemaVersion)
         {
-            if (schemaVersion >= DBSchemaVersions.v9_60_00)
+            if (schemaVersion >= DBSchemaVersions.TouchQuoteCatalogSupport)
             {
                 using (IDbCommand cmd = connection.CreateCommand())
                 {
@@ -628,8 +628,8 @@ namespace WeltaRia.Data
         {
             List<AssessmentTQProduct> allProducts = new List<AssessmentTQProduct>();
 
-            // On schemas older than v9_60_00 the result is an empty list, not null.
-            if (schemaVersion >= DBSchemaVersions.v9_60_00)
+            // On schemas older than TouchQuoteCatalogSupport the result is an empty list, not null.
+            if (schemaVersion >= DBSchemaVersions.TouchQuoteCatalogSupport)
             {
                 using (IDbCommand cmd = connection.CreateCommand())
                 {
@@ -778,19 +778,19 @@ namespace WeltaRia.Data
             }
 
             string cmdStr = "SELECT L.DimensionID,A.AnswerID,A.DisplayName,A.FloatValue";
-            // AnswerOrder is selected for local databases and for remote schemas from v4_20_00.
+            // AnswerOrder is selected for local databases and for remote schemas from DatabaseBasedMeasurementType.
             // The reader below must skip the same column under the same condition.
-            if (SchemaVersion >= DBSchemaVersions.v4_20_00 || !Remote)
+            if (SchemaVersion >= DBSchemaVersions.DatabaseBasedMeasurementType || !Remote)
             {
                 cmdStr += ",A.AnswerOrder";
             }
             // add the visible flag to the columns to be pulled 
             cmdStr += ",A.Visible,A.BackendName";
-            if (SchemaVersion >= DBSchemaVersions.v5_20_01)
+            if (SchemaVersion >= DBSchemaVersions.ProductGroupsInPKRules)
             {
                 cmdStr += ",A.HelpImage,A.HelpDescription";
             }
-            if (SchemaVersion >= DBSchemaVersions.v9_10_05)
+            if (SchemaVersion >= DBSchemaVersions.NomenclatureMappingRulesToGrilleApps)
             {
                 cmdStr += ",A.InfoLinkURL,A.InfoLinkIconURL,A.InfoLinkToolTipMessage";
             }
@@ -843,7 +843,7 @@ namespace WeltaRia.Data
                             double flt = Convert.ToDouble(rdr[ii++]);
                             newAnswer.FloatValue = (float)flt;
                             newAnswer.DisplayName = DataAccessStatic.Translate(displayName, DimType, newAnswer.ID.ToString(), "DisplayName", EnableTranslator, Translator);
-                            if (SchemaVersion >= DBSchemaVersions.v4_20_00 || !Remote)
+                            if (SchemaVersion >= DBSchemaVersions.DatabaseBasedMeasurementType || !Remote)
                             {
                                 newAnswer.Order = Convert.ToInt32(rdr[ii++]);
                             }
@@ -863,7 +863,7 @@ namespace WeltaRia.Data
                                 newAnswer.BackendName = displayName;
                             }
 
-                            if (SchemaVersion >= DBSchemaVersions.v5_20_01)
+                            if (SchemaVersion >= DBSchemaVersions.ProductGroupsInPKRules)
                             {
                                 // help image/howItWorks image file path
                                 t = rdr[ii++];
@@ -879,7 +879,7 @@ namespace WeltaRia.Data
                                     newAnswer.HelpDescription = DataAccessStatic.Translate(t.ToString(), DimType, newAnswer.ID.ToString(), "HelpDescription", EnableTranslator, Translator);
                                 }
                             }
-                            if (SchemaVersion >= DBSchemaVersions.v9_10_05)
+                            if (SchemaVersion >= DBSchemaVersions.NomenclatureMappingRulesToGrilleApps)
                             {
                                 // InfoLinkURL
                                 t = rdr[ii++];

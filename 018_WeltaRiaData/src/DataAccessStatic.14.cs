@@ -63,7 +63,7 @@ namespace WeltaRia.Data
                 {
                     tsql.Append(", n.NomenclatureRole");
                 }
-                if (schemaVersion >= DBSchemaVersions.v8dot9)
+                if (schemaVersion >= DBSchemaVersions.Nomenclature)
                 {
                     tsql.Append(", n.RootNodeID ");
                 }
@@ -118,7 +118,7 @@ namespace WeltaRia.Data
                         {
                             nv.Role = (NomenclatureRoles)Convert.ToInt32(dr[7]);
                         }
-                        if (schemaVersion >= DBSchemaVersions.v8dot9 && !dr.IsDBNull(8))
+                        if (schemaVersion >= DBSchemaVersions.Nomenclature && !dr.IsDBNull(8))
                         {
                             nv.RootNodeID = Convert.ToInt32(dr[8]);
                         }
@@ -203,7 +203,7 @@ namespace WeltaRia.Data
         internal static bool BrandContainsMappingToNomenclatureVersion(NomenclatureVersion nomenclatureVersion, IDbConnection connection, DBSchemaVersions schemaVersion, bool remote)
         {
             // v8.9 is the schema version where mapping of nomenclature answers to window set was introduced.
-            if (schemaVersion < DBSchemaVersions.v8dot9)
+            if (schemaVersion < DBSchemaVersions.Nomenclature)
             {
                 // It means the database is old and doesn't store answer to window set information.
                 return false;
@@ -270,7 +270,7 @@ namespace WeltaRia.Data
         {
             List<GpsWindowSetMapping> mappings = new List<GpsWindowSetMapping>();
 
-            if (schemaVersion < DBSchemaVersions.v8dot9)
+            if (schemaVersion < DBSchemaVersions.Nomenclature)
             {
                 // We shouldn't pull this data if the database is old (this data is introduced in v8.9)
                 return mappings;
@@ -344,7 +344,7 @@ namespace WeltaRia.Data
         {
             // BOM tables exist only from schema v11.1 on, so older databases get an empty list and
             // no query is run.
-            if (dataAccess.CurrentSchemaVersion < DBSchemaVersions.v11dot1)
+            if (dataAccess.CurrentSchemaVersion < DBSchemaVersions.BomTemplateIDs)
             {
                 return new List<BomTemplate>();
             }

@@ -248,7 +248,7 @@ namespace WeltaRia.Data
                     DBFactory.AddParameterGuid(cmd, "@ClientID", client.ClientID, providerType);
                     // Schema 57 and later uses unicode string parameters, earlier schemas use
                     // ANSI. Sending the wrong type can force conversions against the column type.
-                    if (schemaVersion >= DBSchemaVersions.SchemaVersion_57)
+                    if (schemaVersion >= DBSchemaVersions.PKTransformations)
                     { //if 57 use unicode strings
                         DBFactory.AddParameterUnicodeString(cmd, "@IntegrationID", client.IntegrationID, 50, false);
                         DBFactory.AddParameterUnicodeString(cmd, "@IntegrationID2", client.IntegrationID2, 50, true);
@@ -606,9 +606,9 @@ namespace WeltaRia.Data
             // Translation lookups use GAI as the record key and the column name as the field, so
             // the key, table and field must match the translation store.
             grilleApp.DisplayName = Translate(DataReader["DisplayName"].ToString(), TranslationTables.GrilleApp, grilleApp.GAI.ToString(), "DisplayName", DataAccess.EnableTranslator, DataAccess.Translator);
-            // The help columns exist only from schema 9, and reading them from an older schema
-            // would throw on the missing column.
-            if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_9)
+            // The help columns exist only from HelpImages (10), where the queries select them; reading
+            // them from an older schema would throw on the missing column.
+            if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.HelpImages)
             {
                 o = DataReader["HelpImage"];
                 if (o != DBNull.Value)
@@ -622,9 +622,9 @@ namespace WeltaRia.Data
                 }
             }
 
-            // HoverText is read only when requested and the schema is 87 or later, otherwise it
-            // keeps its default.
-            if (readHoverText && DataAccess.CurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_87)
+            // HoverText is read only when requested and the schema is 88 or later (where the query
+            // selects it), otherwise it keeps its default.
+            if (readHoverText && DataAccess.CurrentSchemaVersion >= DBSchemaVersions.GrilleAppTypeAndGrillePatternAnswerHover)
             {
                 grilleApp.HoverText = Translate(DataReader["HoverText"].ToString(), TranslationTables.GrilleAppAnswerHoverData, GAI.ToString(), "Text", DataAccess.EnableTranslator, DataAccess.Translator).Trim();
             }
@@ -648,7 +648,7 @@ namespace WeltaRia.Data
             grillePattern.Order = Convert.ToInt32(DataReader["GrillePatternOrder"]);
             // BackendName, IsStandardPattern and ParentGrillePatternID are read only from schema
             // 63. Null columns leave the defaults unchanged.
-            if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_63)
+            if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.GrilleStandardization)
             {
                 o = DataReader["BackendName"];
                 if (o != DBNull.Value)
@@ -666,7 +666,7 @@ namespace WeltaRia.Data
                     grillePattern.ParentGrillePatternID = Convert.ToInt32(o);
                 }
             }
-            if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_9)
+            if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.HelpImages)
             {
                 o = DataReader["HelpImage"];
                 if (o != DBNull.Value)

@@ -27,7 +27,7 @@ namespace WeltaRia.Data
             // order and the read order must match exactly. For example, at schema 8.0 with hover
             // text the reads run AnswerID=0 through CustomReportValue=9, InfoLink columns 10 to
             // 12, leadtime=13, QuestionID=14, GroupID=15 and Text=16.
-            bool useOrdinals = SchemaVersion >= DBSchemaVersions._2_0;
+            bool useOrdinals = SchemaVersion >= DBSchemaVersions.AttributeEffectiveDates;
 
             string sqlString = "SELECT ";
 
@@ -40,7 +40,7 @@ namespace WeltaRia.Data
                 sqlString += "A.AnswerID,A.Visible,A.DisplayName,A.StringValue,A.FloatValue,A.AnswerOrder,A.BackendName,A.HelpImage,A.HelpDescription,A.CustomReportValue";
                 // These three columns must stay directly after CustomReportValue to match the
                 // ordinal reads further down.
-                if (SchemaVersion >= DBSchemaVersions._8_0)
+                if (SchemaVersion >= DBSchemaVersions.GrilleQuestionMarketingText)
                 {
                     sqlString += ",A.InfoLinkURL,A.InfoLinkIconURL,A.InfoLinkToolTipMessage";
                 }
@@ -167,7 +167,7 @@ namespace WeltaRia.Data
                             catch { }
                         }
 
-                        if (SchemaVersion >= DBSchemaVersions._8_0)
+                        if (SchemaVersion >= DBSchemaVersions.GrilleQuestionMarketingText)
                         {
                             // This read relies on useOrdinals being true, which holds for every
                             // schema at or above 8.0. The three info-link columns are selected
@@ -273,7 +273,7 @@ namespace WeltaRia.Data
 			StringBuilder SQLStringBuilder = new StringBuilder();
 
 			SQLStringBuilder.AppendLine("SELECT LayoutAnswers.AnswerID,LayoutAnswers.Visible,LayoutAnswers.DisplayName,LayoutAnswers.StringValue,LayoutAnswers.FloatValue,LayoutAnswers.BackendName,LayoutAnswers.HelpImage,LayoutAnswers.HelpDescription,LayoutAnswers.answerorder ");
-            if (SchemaVersion >= DBSchemaVersions._10_0)
+            if (SchemaVersion >= DBSchemaVersions.GrilleQuestionMarketingText)
             {
                 SQLStringBuilder.AppendLine(AddInfoLinksSelect("LayoutAnswers"));
             }
@@ -357,7 +357,7 @@ namespace WeltaRia.Data
 						if(objReader["FloatValue"] != DBNull.Value)
 							answer.FloatValue = (float)Convert.ToDouble(objReader["FloatValue"]);
 
-                        if (SchemaVersion >= DBSchemaVersions._10_0)
+                        if (SchemaVersion >= DBSchemaVersions.GrilleQuestionMarketingText)
                         {
                             AddInfoLinks("LayoutAnswers", answer, objReader, TranslationTables.LayoutAnswers, 
                                 answer.ID.ToString(), EnableTranslator, Translator);

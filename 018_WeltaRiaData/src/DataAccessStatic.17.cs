@@ -479,7 +479,7 @@ namespace WeltaRia.Data
             , Translator Translator)
         {
             string convert = null;
-            if (SchemaVersion >= DBSchemaVersions.Version_3_4_8)
+            if (SchemaVersion >= DBSchemaVersions.MullHelpImages)
             {
                 using (IDbCommand command = Connection.CreateCommand())
                 {
@@ -502,7 +502,7 @@ namespace WeltaRia.Data
                                 convert = obj.ToString();
                                 // Translation needs both the translator flag and a schema of 3.4.9
                                 // or newer. The row ID is what the translation lookup is keyed on.
-                                if (EnableTranslator && SchemaVersion >= DBSchemaVersions.Version_3_4_9 && Translator.IsTranslatableConfiguratorSetting(Key))
+                                if (EnableTranslator && SchemaVersion >= DBSchemaVersions.ProductSelectionSectionTranslations && Translator.IsTranslatableConfiguratorSetting(Key))
                                 {
                                     convert = Translate(
                                         convert
@@ -530,7 +530,7 @@ namespace WeltaRia.Data
         internal static int GetPublishVersion(DBSchemaVersions schemaVersion, IDbConnection connection)
         {
             int value = -1;
-            if (schemaVersion >= DBSchemaVersions.Version_3_8_8)
+            if (schemaVersion >= DBSchemaVersions.PublishVersion)
             {
                 using (IDbCommand command = connection.CreateCommand())
                 {

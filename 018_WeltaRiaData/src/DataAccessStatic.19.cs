@@ -735,7 +735,7 @@ namespace WeltaRia.Data
 		{
 			Dictionary<TipToTipTypes, string> headerDisplayByTipToTipType = new Dictionary<TipToTipTypes, string>();
 			
-			if(schemaVersion >= DBSchemaVersions.DBSchemaVersions_77_RITConsumerGrid)
+			if(schemaVersion >= DBSchemaVersions.StandardSizeGrid)
 			{
 				using(IDbCommand comm = connection.CreateCommand())
 				{
@@ -771,7 +771,7 @@ namespace WeltaRia.Data
 		{
 			bool usesCallSizeGrid = false;
 	
-			if(schemaVersion >= DBSchemaVersions.DBSchemaVersions_77_RITConsumerGrid)
+			if(schemaVersion >= DBSchemaVersions.StandardSizeGrid)
 			{
 				using(IDbCommand comm = connection.CreateCommand())
 				{
@@ -816,7 +816,7 @@ namespace WeltaRia.Data
         {
             bool usesCallSizeGrid = false;
 
-            if(schemaVersion >= DBSchemaVersions.DBSchemaVersions_77_RITConsumerGrid)
+            if(schemaVersion >= DBSchemaVersions.StandardSizeGrid)
             {
                 using(IDbCommand comm = connection.CreateCommand())
                 {

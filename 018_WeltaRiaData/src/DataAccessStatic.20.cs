@@ -503,7 +503,7 @@ namespace WeltaRia.Data
             NameIDList stepSetNames = new NameIDList();
 
             // Older schemas leave the list empty rather than querying a table they may not have.
-            if (currentSchemaVersion >= DBSchemaVersions.SchemaChangeVersion_3002)
+            if (currentSchemaVersion >= DBSchemaVersions.Steps)
             {
                 using (IDbCommand command = pplusConn.CreateCommand())
                 {

@@ -27,7 +27,7 @@ namespace WeltaRia.Data
             bool enableTranslator,
             Translator translator)
         {
-            if ((int) schemaVersion < (int) DBSchemaVersions.Version095_20110314)
+            if ((int) schemaVersion < (int) DBSchemaVersions.ProductLists)
             {
                 return null;
             }
@@ -39,7 +39,7 @@ namespace WeltaRia.Data
             {
                 // From Version102 on, BackendName is sent as a Unicode parameter. Older schemas
                 // use ANSI, so the parameter type must follow the column type.
-                if ((int)schemaVersion >= (int)DBSchemaVersions.Version102_20200601)
+                if ((int)schemaVersion >= (int)DBSchemaVersions.I18NForFeb2019MajorRelease)
                 {
                     ZALDETIA.LocalDataAccess.DBFactory.AddParameterUnicodeString(command, "@BackendName", backendName, 50, true);
                 }
@@ -184,7 +184,7 @@ where r.DoorModelID = @DoorModelID
         {
             string sImage = string.Empty;
             iSeriesID = 0;
-            if (SchemaVersion >= DBSchemaVersions.Version083_20080904)
+            if (SchemaVersion >= DBSchemaVersions.SeriesImageLocation)
             {
                 string Query = "SELECT ID, ImageLocation FROM Templates";
                 Query += " WHERE Type = @Type AND ID = (SELECT seriesID FROM WindowSets WHERE WindowSetID = @WSID)";
@@ -229,7 +229,7 @@ where r.DoorModelID = @DoorModelID
         {
 
             Dictionary<int, Template> localcache = new Dictionary<int, Template>();
-            if (schemaVersion < DBSchemaVersions.Version089_20080514)
+            if (schemaVersion < DBSchemaVersions.GuidedProductSelection)
             {
                 return localcache;
             }
@@ -279,7 +279,7 @@ where r.DoorModelID = @DoorModelID
         internal static int GetSeriesFamilyIDForWindowSet(IDbConnection connection, DBSchemaVersions schemaVersion, int windowsetID)
         {
             int i = 0;
-            if (schemaVersion >= DBSchemaVersions.Version089_20080514)
+            if (schemaVersion >= DBSchemaVersions.GuidedProductSelection)
             {
                 using (IDbCommand myCommand = connection.CreateCommand())
                 {
@@ -573,7 +573,7 @@ where r.DoorModelID = @DoorModelID
             var pls = GetAllProductLists(connection, currentBrandID, enableTranslator, translator, configuratorImagesRelativePath, schemaVersion, cache, cacheSettings);
             // Product filters exist only from Version107 on. The filter lookup is skipped when
             // there is nothing to filter.
-            if ((schemaVersion >= DBSchemaVersions.Version107_20231004) && (pls.Count > 0))
+            if ((schemaVersion >= DBSchemaVersions.ProductListFilters) && (pls.Count > 0))
             {
                 HashSet<int> disallowedIds = GetRecordsHiddenByProductFilters(client, user, currentContext, connection, schemaVersion, providerType, cache, cacheSettings,
                                                             "ProductFiltersToProductLists", "ProductListID");
@@ -604,7 +604,7 @@ where r.DoorModelID = @DoorModelID
                 DataAccessCacheTimeToLiveSettings cacheSettings)
         {
 
-            if (schemaVersion < DBSchemaVersions.Version095_20110314)
+            if (schemaVersion < DBSchemaVersions.ProductLists)
             {
                 return new System.Collections.Generic.List<ProductListInfo>();
             }
@@ -628,7 +628,7 @@ where r.DoorModelID = @DoorModelID
                         // DisplayOrder and GroupName exist only from Version104 on. The same
                         // version check at the read decides whether columns 6 and 7 are present,
                         // so the two checks must stay in step.
-                        if (schemaVersion >= DBSchemaVersions.Version104_20231201)
+                        if (schemaVersion >= DBSchemaVersions.ProductListDisplayOrder)
                         {
                             cmd.CommandText += ",DisplayOrder, GroupName ";
                         }
@@ -652,7 +652,7 @@ where r.DoorModelID = @DoorModelID
                                 // those cases.
                                 int displayOrder = 0;
                                 string groupName = string.Empty;
-                                if (schemaVersion >= DBSchemaVersions.Version104_20231201)
+                                if (schemaVersion >= DBSchemaVersions.ProductListDisplayOrder)
                                 {
                                     if (!dr.IsDBNull(6))
                                         displayOrder = dr.GetInt32(6);
@@ -701,7 +701,7 @@ where r.DoorModelID = @DoorModelID
             int currentBrandID,
             string configuratorImagesRelativePath)
         {
-            if (schemaVersion < DBSchemaVersions.Version095_20110314)
+            if (schemaVersion < DBSchemaVersions.ProductLists)
             {
                 tiles = new System.Collections.Generic.List<ProductListTile>();
                 questions = new System.Collections.Generic.List<ProductListQuestion>();
@@ -769,7 +769,7 @@ where r.DoorModelID = @DoorModelID
             int currentBrandID,
             string configuratorImagesRelativePath)
         {
-            if (schemaVersion < DBSchemaVersions.Version095_20110314)
+            if (schemaVersion < DBSchemaVersions.ProductLists)
             {
                 tiles = new System.Collections.Generic.List<ProductListTile>();
                 questions = new System.Collections.Generic.List<ProductListQuestion>();
@@ -856,7 +856,7 @@ where r.DoorModelID = @DoorModelID
         {
             // Keyword tables only exist from schema Version108 on. Older schemas always get an
             // empty set.
-            if (schemaVersion < DBSchemaVersions.Version108_20250311)
+            if (schemaVersion < DBSchemaVersions.ProductListKeywords)
             {
                 return new HashSet<int>();
             }

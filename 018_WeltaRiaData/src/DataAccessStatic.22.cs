@@ -27,9 +27,9 @@ namespace WeltaRia.Data
                                                        DataAccessCacheTimeToLiveSettings cacheSettings)
         {
 
-            // Before Schema_108 the keyword tables are not queried, and an empty mapping is
+            // Before ProductListKeywords the keyword tables are not queried, and an empty mapping is
             // returned without touching the cache.
-            if (schemaVersion < DBSchemaVersions.Schema_108)
+            if (schemaVersion < DBSchemaVersions.ProductListKeywords)
             {
                 return new Dictionary<int, List<int>>();
             }
@@ -77,7 +77,7 @@ namespace WeltaRia.Data
                                                                 FENMEROObjectCache cache,
                                                                 DataAccessCacheTimeToLiveSettings cacheSettings)
         {
-            if (schemaVersion < DBSchemaVersions.Schema_108)
+            if (schemaVersion < DBSchemaVersions.ProductListKeywords)
             {
                 return new List<Tuple<int, string>>();
             }
@@ -110,7 +110,7 @@ namespace WeltaRia.Data
                                                                DBSchemaVersions schemaVersion,
                                                                bool enableTranslator)
         {
-            if (schemaVersion < DBSchemaVersions.Schema_108)
+            if (schemaVersion < DBSchemaVersions.ProductListKeywords)
             {
                 return new List<Tuple<int, string>>();
             }
@@ -442,9 +442,9 @@ namespace WeltaRia.Data
             DBFactory.AddParameterInt32(command, "@productListID", productListID);
             if (filterByBackendName)
             {
-                // From Schema_102 the backend name is sent as Unicode; earlier schemas get an ANSI
+                // From I18NForFeb2019MajorRelease the backend name is sent as Unicode; earlier schemas get an ANSI
                 // parameter, both limited to 50 characters.
-                if (schemaVersion >= DBSchemaVersions.Schema_102)
+                if (schemaVersion >= DBSchemaVersions.I18NForFeb2019MajorRelease)
                     DBFactory.AddParameterUnicodeString(command, "@productListTileBackendName",
                                                 productListTileBackendName, 50, false);
                 else
@@ -454,7 +454,7 @@ namespace WeltaRia.Data
 
             var sb = new StringBuilder();
             sb.Append("SELECT t.ID, t.BackendName, t.DisplayName, t.ImageLocation, t.Header, t.Description, t.InfoLinkURL, t.DisplayOrder as GeneralDisplayOrder");
-            if (schemaVersion >= DBSchemaVersions.Schema_109)
+            if (schemaVersion >= DBSchemaVersions.ProductListTileOrderPerList)
             {
                 sb.Append(", tl.DisplayOrder as ListSpecificDisplayOrder");
             }

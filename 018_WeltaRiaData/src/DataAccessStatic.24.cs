@@ -37,7 +37,7 @@ namespace WeltaRia.Data
 			if (unit == null)
 				return null;
 
-			if (schemaVersion < DBSchemaVersions._39)
+			if (schemaVersion < DBSchemaVersions.EntryDoorTemplates)
 				return null;
 
 			Question mainGlassQuestion = GetEntryDoorMainGlassQuestion(connection, localDataProviderType, schemaVersion, unit, cache, cacheSettings);
@@ -65,7 +65,7 @@ namespace WeltaRia.Data
 		internal static EntryDoorSlabGlassOffsetGroup GetEntryDoorSlabGlassOffsetGroup(OnDemandConnection connection, DataProviderType? localDataProviderType, DBSchemaVersions schemaVersion,
 			int entryDoorGroupId, EntryDoorSlabDefinition slabDefinition, Answer mainGlassAnswer, FENMEROObjectCache cache, DataAccessCacheTimeToLiveSettings cacheSettings)
 		{
-			if (schemaVersion < DBSchemaVersions._39)
+			if (schemaVersion < DBSchemaVersions.EntryDoorTemplates)
 				return null;
 
 			// A missed lookup is cached as a new EntryDoorSlabGlassOffsetGroup instead of null, so
@@ -129,7 +129,7 @@ namespace WeltaRia.Data
 				// EntryDoorGroupID exists only from schema 67 on. On older schemas groups are not
 				// filtered by entry door group, and the parameter below must be added under the
 				// same condition.
-				if (schemaVersion >= DBSchemaVersions._67)
+				if (schemaVersion >= DBSchemaVersions.WindowsetCallSizes)
 					sb.AppendLine("AND OG.EntryDoorGroupID = @EntryDoorGroupID");
 				// The leading space keeps this on its own token when the schema 67 line is
 				// skipped.
@@ -140,7 +140,7 @@ namespace WeltaRia.Data
 				cmd.CommandText = sb.ToString();
 
 				DBFactory.AddParameterInt32(cmd, "@SlabDefinitionID", slabDefinitionID);
-				if (schemaVersion >= DBSchemaVersions._67)
+				if (schemaVersion >= DBSchemaVersions.WindowsetCallSizes)
 					DBFactory.AddParameterInt32(cmd, "@EntryDoorGroupID", groupId);
 				DBFactory.AddParameterGuid(cmd, "@GlassAnswerID", answerID, localDataProviderType);
 				using (var dr = cmd.ExecuteReader())
@@ -165,7 +165,7 @@ namespace WeltaRia.Data
 					offsets.AppendLine("SELECT [Order], CenterOffsetX, OffsetX, OffsetY FROM EntryDoorSlabGlassOffsets");
 					offsets.AppendLine();
 					offsets.AppendLine("WHERE GroupID = @ID ORDER BY [Order]");
-					if (schemaVersion >= DBSchemaVersions._86)
+					if (schemaVersion >= DBSchemaVersions.EntryDoorDaylightOpeningOffsets)
 					{
 						daylightOffsets.AppendLine("SELECT ID, OffsetType, OffsetValue FROM EntryDoorDaylightOpeningOffsets");
 						daylightOffsets.AppendLine();
@@ -209,7 +209,7 @@ namespace WeltaRia.Data
 							EntryDoorSlabGlassOffsetsRead(reader, offsetGroup);
 							// The schema check keeps the reader from calling NextResult when no
 							// daylight query was sent.
-							if (schemaVersion >= DBSchemaVersions._86 && reader.NextResult())
+							if (schemaVersion >= DBSchemaVersions.EntryDoorDaylightOpeningOffsets && reader.NextResult())
 							{
 								EntryDoorDaylightOpeningOffsetsRead(reader, offsetGroup);
 							}
@@ -260,7 +260,7 @@ namespace WeltaRia.Data
 		{
 			// This returns null, not an empty list, for a null unit or a schema before 39; callers
 			// must tell the two apart.
-			if (unit == null || schemaVersion < DBSchemaVersions._39)
+			if (unit == null || schemaVersion < DBSchemaVersions.EntryDoorTemplates)
 				return null;
 
 			// The assignments come in FilterOrder. Questions the unit does not have are dropped,
@@ -281,7 +281,7 @@ namespace WeltaRia.Data
 		internal static QuestionList GetEntryDoorQuestions(OnDemandConnection connection, DataProviderType? localDataProviderType,
 			DBSchemaVersions schemaVersion, AWindow unit, EntryDoorQuestionCategories level, FENMEROObjectCache cache, DataAccessCacheTimeToLiveSettings cacheSettings)
 		{
-			if (schemaVersion < DBSchemaVersions._39)
+			if (schemaVersion < DBSchemaVersions.EntryDoorTemplates)
 				return null;
 
 			if (unit == null)
@@ -301,7 +301,7 @@ namespace WeltaRia.Data
 		internal static Question GetEntryDoorMainGlassQuestion(OnDemandConnection connection, DataProviderType? localDataProviderType,
 			DBSchemaVersions schemaVersion, AWindow unit, FENMEROObjectCache cache, DataAccessCacheTimeToLiveSettings cacheSettings)
 		{
-			if (schemaVersion < DBSchemaVersions._39)
+			if (schemaVersion < DBSchemaVersions.EntryDoorTemplates)
 				return null;
 
 			if (unit == null)
@@ -372,12 +372,12 @@ namespace WeltaRia.Data
 
 				// Before schema 67 there is no GroupID column, so every assignment is returned
 				// whatever groupId is given.
-				if (schemaVersion >= DBSchemaVersions._67)
+				if (schemaVersion >= DBSchemaVersions.WindowsetCallSizes)
 					sb.AppendLine("WHERE GroupID = @GroupID");
 				sb.AppendLine("ORDER BY FilterOrder");
 				cmd.CommandText = sb.ToString();
 				
-				if (schemaVersion >= DBSchemaVersions._67)
+				if (schemaVersion >= DBSchemaVersions.WindowsetCallSizes)
 					DBFactory.AddParameterInt32(cmd, "@GroupID", groupId);
 
 				using (var dr = cmd.ExecuteReader())
@@ -413,7 +413,7 @@ namespace WeltaRia.Data
 		{
 			// Every fallback path returns CallSize, so callers cannot tell a stored CallSize from
 			// a missing row or an unknown ID.
-			if (schemaVersion < DBSchemaVersions._106)
+			if (schemaVersion < DBSchemaVersions.NominalSizeEdsTemplates)
 				return EntryDoorGroupSizeType.CallSize;
 
 			if (groupId == 0)
@@ -450,7 +450,7 @@ namespace WeltaRia.Data
 		//------------------------------
 		public static DBSchemaVersions GetDBSchemaVersion(IDbConnection Connection, bool RemoteMode) // this is your indicator of schema version 0
 		{
-			DBSchemaVersions result = DBSchemaVersions.None;
+			DBSchemaVersions result = DBSchemaVersions.NotSet;
 			try
 			{
 				using (var dbCommand = Connection.CreateCommand())
@@ -467,8 +467,8 @@ namespace WeltaRia.Data
 			{
 			}//ignore all exceptions, versions 0 - 18 don't have this table, perhaps
 
-			if (result == DBSchemaVersions.None)
-				result = DBSchemaVersions._1;
+			if (result == DBSchemaVersions.NotSet)
+				result = DBSchemaVersions.Initial;
 
 			return result;
 		}
@@ -488,7 +488,7 @@ namespace WeltaRia.Data
 
 			GrilleQuestionGroup result = new GrilleQuestionGroup();
 
-			if (SchemaVersion >= DBSchemaVersions._19)
+			if (SchemaVersion >= DBSchemaVersions.GrilleQuestionGroup)
 			{
 				GetGrilleQuestionGroup(Connection, RemoteMode, SchemaVersion, ref result);
 
@@ -528,13 +528,13 @@ namespace WeltaRia.Data
 								question.NoneSelectedName = (string)reader["NoneSelectedName"];
 								question.Visible = (bool)reader["DefaultVisible"];
 								
-								if (SchemaVersion >= DBSchemaVersions._50)
+								if (SchemaVersion >= DBSchemaVersions.GrilleQuestionStopTypes)
 								{
 									if (reader["UnansweredStopType"] != DBNull.Value)
 										question.UnansweredStopType = (StopTypeEnum)Convert.ToInt32(reader["UnansweredStopType"]);
 								}
 
-								if (SchemaVersion >= DBSchemaVersions._94)
+								if (SchemaVersion >= DBSchemaVersions.GrilleQuestionMarketingText)
 								{
 									var marketingText = reader["MarketingText"];
 									if (marketingText != DBNull.Value)
@@ -567,7 +567,7 @@ namespace WeltaRia.Data
 			GrilleQuestion.DisplayName = Translate(GrilleQuestion.DisplayName, TranslationTables.GrilleQuestions, ID, "DisplayName", EnableTranslator, Translator);
 			GrilleQuestion.NoneSelectedName = Translate(GrilleQuestion.NoneSelectedName, TranslationTables.GrilleQuestions, ID, "NoneSelectedName", EnableTranslator, Translator);
 
-			if (SchemaVersion >= DBSchemaVersions._94)
+			if (SchemaVersion >= DBSchemaVersions.GrilleQuestionMarketingText)
 			{
 				GrilleQuestion.MarketingText = Translate(GrilleQuestion.MarketingText, TranslationTables.GrilleQuestions, ID, "MarketingText", EnableTranslator, Translator);
 			}
@@ -583,7 +583,7 @@ namespace WeltaRia.Data
 		public static void GetGrilleQuestionGroup(IDbConnection Connection, bool RemoteMode, DBSchemaVersions? SchemaVersion, ref GrilleQuestionGroup GQG)
 		{
 			// A null schema version is treated as new enough, so the query runs.
-			if ((!SchemaVersion.HasValue) || (SchemaVersion.GetValueOrDefault(DBSchemaVersions.None) >= DBSchemaVersions._19))
+			if ((!SchemaVersion.HasValue) || (SchemaVersion.GetValueOrDefault(DBSchemaVersions.NotSet) >= DBSchemaVersions.GrilleQuestionGroup))
 			{
 				var SQL = "SELECT * FROM GrilleQuestionGroup ";
 				SQL += "WHERE GQGID = 1";
@@ -620,7 +620,7 @@ namespace WeltaRia.Data
 		public static int GetGrilleQuestionGroupOrder(IDbConnection Connection, bool RemoteMode, DBSchemaVersions? SchemaVersion)
 		{
 			int Result = 0;
-			if ((!SchemaVersion.HasValue) || (SchemaVersion.GetValueOrDefault(DBSchemaVersions.None) >= DBSchemaVersions._19))
+			if ((!SchemaVersion.HasValue) || (SchemaVersion.GetValueOrDefault(DBSchemaVersions.NotSet) >= DBSchemaVersions.GrilleQuestionGroup))
 			{
 				var SQL = "SELECT GQGOrder FROM GrilleQuestionGroup ";
 				SQL += "WHERE GQGID = 1";

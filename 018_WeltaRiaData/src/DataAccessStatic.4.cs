@@ -81,7 +81,7 @@ namespace WeltaRia.Data
                 sSqlStatement = "SELECT M.MullID,M.Visible,M.DisplayName,M.BackendName ";
                 // Help columns exist only from schema 48.1 on. Their reads at the end of the loop
                 // sit behind the same version check, so the column lists match.
-                if (DatabaseSchemaVersion >= DBSchemaVersions.Version48_1)
+                if (DatabaseSchemaVersion >= DBSchemaVersions.MullHelpImages)
                 {
                     sSqlStatement += ",M.HelpImage,M.HelpDescription ";
                 }
@@ -159,7 +159,7 @@ namespace WeltaRia.Data
 
 
                         // Set additional column values based upon the Schema Version
-                        if (DatabaseSchemaVersion >= DBSchemaVersions.Version48_1)
+                        if (DatabaseSchemaVersion >= DBSchemaVersions.MullHelpImages)
                         {
                             // These reads must use the same version test as the SELECT above.
                             // Reading a column that was not selected would fail.
@@ -212,12 +212,12 @@ namespace WeltaRia.Data
 
                     // The consistency columns are selected only from 43.2 on. The read block below
                     // branches on the same version.
-                    if (DatabaseSchemaVersion >= DBSchemaVersions.Version43_2) //Version 43.2 = PPlus 2008
+                    if (DatabaseSchemaVersion >= DBSchemaVersions.ConsistencyChecks) //Version 43.2 = PPlus 2008
                     {
                         sSqlStatement += ",MQ.ConsistencyCheck,MQ.ConsistencyCheckLockedForExternal";
                     }
 
-                    if (DatabaseSchemaVersion >= DBSchemaVersions.Version59_0)
+                    if (DatabaseSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
                     {
                         sSqlStatement += ",MQ.AllowDrawingPreview";
                     }
@@ -268,7 +268,7 @@ namespace WeltaRia.Data
                                 oMQ.QuestionOrder = Convert.ToInt32(oResults["QuestionOrder"]);
 
                             // Set additional column values based upon the Schema Version
-                            if (DatabaseSchemaVersion >= DBSchemaVersions.Version43_2) //Version 43.2 = PPlus 2008
+                            if (DatabaseSchemaVersion >= DBSchemaVersions.ConsistencyChecks) //Version 43.2 = PPlus 2008
                             {
                                 if (oResults["IncludeInAttributeDisplay"] != DBNull.Value)
                                     oMQ.IncludeInAttributeDisplay = Convert.ToBoolean(oResults["IncludeInAttributeDisplay"]);
@@ -290,7 +290,7 @@ namespace WeltaRia.Data
 
                             // The version test comes before the column read, so older schemas
                             // never touch a column they lack.
-                            if (DatabaseSchemaVersion >= DBSchemaVersions.Version59_0 && oResults["AllowDrawingPreview"] != DBNull.Value)
+                            if (DatabaseSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering && oResults["AllowDrawingPreview"] != DBNull.Value)
                                 oMQ.AllowDrawingPreview = Convert.ToBoolean(oResults["AllowDrawingPreview"]);
 
                             FilteringTypes FilterType = FilteringTypes.NotSet;

@@ -39,7 +39,7 @@ namespace WeltaRia.Data
 				// The effective-date filter and the descending order apply only to the Classic
 				// table on schema 2.0 or later. The Modernized table gets no date filter, so every
 				// row for each key is read.
-				if (schemaVersion >= DBSchemaVersions.Version_2_0 && tableFormat == AttributesTableFormat.Classic)
+				if (schemaVersion >= DBSchemaVersions.AttributeEffectiveDates && tableFormat == AttributesTableFormat.Classic)
 				{
 					// PARADIGM PLUS: FILTER BY EFFECTIVE DATE
 					txt += " AND (EffectiveDate <= @EffectiveDate OR EffectiveDate is null) ORDER BY EffectiveDate DESC";
@@ -71,7 +71,7 @@ namespace WeltaRia.Data
 					DBFactory.AddParameterAnsiString(cmd, "@Attr2", attr2 ?? string.Empty, 254, false);
 
 					// LOOK UP ONLY VALUES VALID FOR EFFECTIVE DATE
-					if (schemaVersion >= DBSchemaVersions.Version_2_0)
+					if (schemaVersion >= DBSchemaVersions.AttributeEffectiveDates)
 					{
 						DBFactory.AddParameterDate(cmd, "@EffectiveDate", effectiveDate);
 					}
@@ -164,9 +164,9 @@ namespace WeltaRia.Data
 			{
 				// INJECTED WILL ALWAYS USE THE PARADIGM PLUS SELECT
 				string sqlTxt = "SELECT DisplayName,BarThickness,ExteriorOffset,InteriorOffset,InternalOffset,LightSpeedOffsetHead,LightSpeedOffsetSide,MinDistance,TDL,Moniker,GrilleAppOrder";
-				// Help columns exist only from schema 14.0. CreateGrilleAppFromDataReader must
+				// Help columns exist only from HelpImages. CreateGrilleAppFromDataReader must
 				// read them only in that case.
-				if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.Version_14_0)
+				if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.HelpImages)
 				{
 					sqlTxt += ",HelpImage,HelpDescription";
 				}
@@ -354,13 +354,13 @@ namespace WeltaRia.Data
 			else
 			{
 				string sqlTxt = "SELECT DisplayName,Moniker,GrillePatternOrder";
-				if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.Version_14_0)
+				if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.HelpImages)
 				{
 					sqlTxt += ",HelpImage,HelpDescription";
 				}
 				// The extra pattern columns exist only from schema 3.1.2. The reader must match
 				// this column list.
-				if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.Version_3_1_2) // Version 63
+				if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.GrilleStandardization) // Version 63
 				{
 					sqlTxt += ",IsStandardPattern,ParentGrillePatternID,BackendName";
 				}

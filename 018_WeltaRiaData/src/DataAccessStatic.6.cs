@@ -38,12 +38,12 @@ namespace WeltaRia.Data
 
             string sSQL = "SELECT GA.GAI,GA.DisplayName,GA.BarThickness,GA.ExteriorOffset,GA.InteriorOffset,GA.InternalOffset,GA.LightSpeedOffsetHead,GA.LightSpeedOffsetSide,GA.MinDistance,GA.TDL,GA.Moniker,GA.GrilleAppOrder";
 
-            if (DataAccess.CurrentSchemaVersion >= ModuleSchema.Ver_1_0_0_10)
+            if (DataAccess.CurrentSchemaVersion >= ModuleSchema.HelpImages)
             {
                 sSQL += ",GA.helpimage,GA.HelpDescription";
             }
 
-            if (DataAccess.CurrentSchemaVersion >= ModuleSchema.Ver_1_0_0_88)
+            if (DataAccess.CurrentSchemaVersion >= ModuleSchema.GrilleAppTypeAndGrillePatternAnswerHover)
             {
                 sSQL += ",GAAH.Text AS HoverText ";
             }
@@ -53,7 +53,7 @@ namespace WeltaRia.Data
             sSQL += "INNER JOIN GrilleAppToWindow ";
             sSQL += "ON GA.GAI = GrilleAppToWindow.GAI)";
 
-            if (DataAccess.CurrentSchemaVersion >= ModuleSchema.Ver_1_0_0_88)
+            if (DataAccess.CurrentSchemaVersion >= ModuleSchema.GrilleAppTypeAndGrillePatternAnswerHover)
             {
                 sSQL += " LEFT JOIN GrilleAppTypeAnswerHoverData GAAH";
                 sSQL += " ON GA.GAI=GAAH.AnswerID ";
@@ -284,13 +284,13 @@ namespace WeltaRia.Data
             bool bNoPkDLLsFound = DataAccess.NoPkDLLs || !(DataAccess.ParadigmPlusAppConfig == null) && DataAccess.ParadigmPlusAppConfig.WindowGrilleAppsAndGrillePatternsContainGenericObjects;
 
             string sSQL = "SELECT GP.GPI,GP.DisplayName,GP.Moniker,GP.GrillePatternOrder";
-            if (DataAccess.CurrentSchemaVersion >= ModuleSchema.Ver_1_0_0_10)
+            if (DataAccess.CurrentSchemaVersion >= ModuleSchema.HelpImages)
             {
                 sSQL += ",GP.HelpImage,GP.HelpDescription";
             }
             // The pattern columns selected depend on the schema version. The readers must cope
             // with older databases that lack HelpImage or IsStandardPattern.
-            if (DataAccess.CurrentSchemaVersion >= ModuleSchema.Ver_1_0_0_63)
+            if (DataAccess.CurrentSchemaVersion >= ModuleSchema.GrilleStandardization)
             {
                 sSQL += ",GP.IsStandardPattern,GP.ParentGrillePatternID,GP.BackendName";
             }

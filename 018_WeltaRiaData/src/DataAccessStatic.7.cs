@@ -139,9 +139,9 @@ namespace WeltaRia.Data
                         question.Visible = bVisible;
                         question.DefaultVisible = bVisible;
                         question.BackendName = (System.String) (((IDataRecord) rdr)["BackendName"]);
-                        // The IncludeInAttributeDisplay column exists only from Version_3, and a
+                        // The IncludeInAttributeDisplay column exists only from schema IncludeInAttributeDisplay, and a
                         // null value leaves the property at its default.
-                        if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.Version_3)
+                        if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.IncludeInAttributeDisplay)
                         {
                             if (((IDataRecord) rdr)["IncludeInAttributeDisplay"] != DBNull.Value)
                             {
@@ -150,7 +150,7 @@ namespace WeltaRia.Data
                         }
 
                         //Version 33 fields which could be null
-                        if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.Version_33)
+                        if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.ConsistencyChecks)
                         {
                             if (((IDataRecord) rdr)["ConsistencyCheck"] != DBNull.Value)
                             {
@@ -196,11 +196,11 @@ namespace WeltaRia.Data
                         //v142 new marketing fields for question
                         if (infoLinkIconURLiOrdinal >= 0)
                         {
-                            if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.Version_98)
+                            if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.GrillePatternTranslations)
                             {
                                 if (((IDataRecord)rdr)["InfoLinkIconURL"] != System.DBNull.Value)
                                 {
-                                    // From Version_98 onward the link and icon texts go through
+                                    // From GrillePatternTranslations onward the link and icon texts go through
                                     // the translator. Older schemas use the raw column values.
                                     question.InfoLinkIconURL = Translate((string)((IDataRecord)rdr)["InfoLinkIconURL"], TranslationTables.Questions, question.QuestionID.ToString(), "InfoLinkIconURL", DataAccess.EnableTranslator, DataAccess.Translator);
                                 }
@@ -229,10 +229,10 @@ namespace WeltaRia.Data
                             }
 
                             // The tooltip is assigned untranslated first and then translated from
-                            // Version_94. This threshold differs from the Version_98 one used for
+                            // GrilleQuestionMarketingText. This threshold differs from the GrillePatternTranslations one used for
                             // the links. When the column is null, Translate receives whatever
                             // MarketingText already held.
-                            if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.Version_94)
+                            if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.GrilleQuestionMarketingText)
                             {
                                 question.MarketingText = Translate(question.MarketingText, TranslationTables.Questions, question.QuestionID.ToString(), "InfoLinkToolTipMessage", DataAccess.EnableTranslator, DataAccess.Translator);
                             }
@@ -332,7 +332,7 @@ namespace WeltaRia.Data
                     //and put it all together
                     sql = "SELECT GrillePatternQuestionToAnswer.QuestionID, GrillePatternAnswer.* ";
                     //issue 5313 Question Hover Text
-                    if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.Version_88) //2 extra ms
+                    if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.GrilleAppTypeAndGrillePatternAnswerHover) //2 extra ms
                     {
                         sql += ",GPAH.Text AS HoverText ";
                     }
@@ -340,7 +340,7 @@ namespace WeltaRia.Data
                     sql += "INNER JOIN GrillePatternAnswer ";
                     sql += "ON GrillePatternQuestionToAnswer.AnswerID = GrillePatternAnswer.AnswerID ) ";
                     //issue 5313 Question Hover Text
-                    if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.Version_88)//-- 2 extra ms
+                    if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.GrilleAppTypeAndGrillePatternAnswerHover)//-- 2 extra ms
                     {
                         sql += " LEFT OUTER JOIN GrillePatternAnswerHoverData GPAH ";
                         sql += " ON GrillePatternAnswer.AnswerID=GPAH.AnswerID ";
@@ -458,14 +458,14 @@ namespace WeltaRia.Data
                             }
 
                             //issue 5313 Question Hover Text work
-                            if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.Version_88 && ((IDataRecord)rdr)["HoverText"] != DBNull.Value)
+                            if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.GrilleAppTypeAndGrillePatternAnswerHover && ((IDataRecord)rdr)["HoverText"] != DBNull.Value)
                             {
                                 answer.HoverText = Translate(((IDataRecord)rdr)["HoverText"].ToString(), TranslationTables.AnswersHoverData, answer.ID.ToString(), "Text", DataAccess.EnableTranslator, DataAccess.Translator);
                             }
 
                             if (infoLinkUrlLiOrdinal >= 0 && ((IDataRecord)rdr)["InfoLinkURL"] != DBNull.Value)
                             {
-                                if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.Version_98)
+                                if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.GrillePatternTranslations)
                                 {
                                     answer.InfoLinkURL = Translate(((IDataRecord)rdr)["InfoLinkURL"].ToString(), TranslationTables.Answers,
                                         answer.ID.ToString(), "InfoLinkURL", DataAccess.EnableTranslator, DataAccess.Translator);
@@ -478,7 +478,7 @@ namespace WeltaRia.Data
 
                             if (infoLinkIconURLiOrdinal >= 0)
                             {
-                                if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.Version_98)
+                                if (DataAccess.CurrentSchemaVersion >= DBSchemaVersions.GrillePatternTranslations)
                                 {
                                     if (((IDataRecord)rdr)["InfoLinkIconURL"] != DBNull.Value)
                                     {
@@ -551,11 +551,11 @@ namespace WeltaRia.Data
         /// <summary>
         /// Walks the ParentGrillePatternID chain upward from GPI. The list is ordered nearest
         /// parent first, excludes GPI itself, and is empty when GPI has no parent. Schemas before
-        /// Version_63 have no parent column, so null is returned there.
+        /// GrilleStandardization have no parent column, so null is returned there.
         /// </summary>
         internal static List<Int32> GetParentGrillePatternIDs(int GPI, IDbConnection Connection, bool RemoteMode, DBSchemaVersions SchemaVersion)
         {
-            if (SchemaVersion < DBSchemaVersions.Version_63)
+            if (SchemaVersion < DBSchemaVersions.GrilleStandardization)
             {
                 return null;
             }
@@ -615,7 +615,7 @@ namespace WeltaRia.Data
         /// <summary>
         /// Returns the parent IDs as a comma-separated string, nearest parent first, without GPI
         /// itself. Two parents give "12,7", for example. The result is empty when there are no
-        /// parents or the schema is older than Version_63.
+        /// parents or the schema is older than GrilleStandardization.
         /// </summary>
         internal static string GetParentGrillePatternIDString(int GPI, IDbConnection Connection, bool RemoteMode, DBSchemaVersions SchemaVersion)
         {
@@ -623,7 +623,7 @@ namespace WeltaRia.Data
             //for parent grills
             List<Int32> parentGPIs;
 
-            if (SchemaVersion >= DBSchemaVersions.Version_63)
+            if (SchemaVersion >= DBSchemaVersions.GrilleStandardization)
             {
                 parentGPIs = GetParentGrillePatternIDs(GPI, Connection, RemoteMode, SchemaVersion);
 

@@ -25,7 +25,7 @@ namespace WeltaRia.Data
         internal static bool HasAnswerHoverText(DBSchemaVersions schemaVersion)
         {
             // Schema 86 is excluded, while 85 and anything from 87 onward are included.
-            return (schemaVersion >= DBSchemaVersions.Version87_EditedBy2020R2Critical || schemaVersion == DBSchemaVersions.Version85_EditedBy20161RC1);
+            return (schemaVersion >= DBSchemaVersions.AnswerHoverStandardStream || schemaVersion == DBSchemaVersions.AnswerHoverCustomStream);
         }
 
         internal static float LookupPricingNonDim(
@@ -64,7 +64,7 @@ namespace WeltaRia.Data
                     // The join exists only so the quote start and stop date filters added further
                     // down can reference pg. Both blocks must use the same schema threshold, or
                     // the SQL will name an unknown alias.
-                    if (SchemaVersion >= DBSchemaVersions.Version27_Tr74B_Ph11_Release)
+                    if (SchemaVersion >= DBSchemaVersions.PGandBSPricing)
                     {
                         priceSQL += "LEFT OUTER JOIN productgroups pg ";
                         priceSQL += "ON pg.id = nondimpricing.ProdGroupID ";
@@ -77,7 +77,7 @@ namespace WeltaRia.Data
                     // Local databases and newer remote schemas take the price code as Unicode,
                     // while older remote schemas take it as ANSI. This presumably matches the
                     // column type of each schema.
-                    if(!RemoteMode || SchemaVersion >= DBSchemaVersions.Version102_Siemens_Tr29721_Release)
+                    if(!RemoteMode || SchemaVersion >= DBSchemaVersions.I18NForFeb2019MajorRelease)
                         codeParam.DbType = DbType.String;
                     else
                         codeParam.DbType = DbType.AnsiString;
@@ -93,7 +93,7 @@ namespace WeltaRia.Data
                     grpParam.Value = nPriceGroupNumber;
                     priceCommand.Parameters.Add(grpParam);
 
-                    if (SchemaVersion >= DBSchemaVersions.Version8)
+                    if (SchemaVersion >= DBSchemaVersions.PriceBooks)
                     {
                         // A price book of null or 0 applies to every book. A row tied to a
                         // specific book matches only when the caller asks for that book.
@@ -105,7 +105,7 @@ namespace WeltaRia.Data
                         priceCommand.Parameters.Add(priceBookParam);
                     }
 
-                    if (SchemaVersion >= DBSchemaVersions.Version27_Tr74B_Ph11_Release)
+                    if (SchemaVersion >= DBSchemaVersions.PGandBSPricing)
                     {
                         // A row matches when its segment equals the caller's, is empty or is null,
                         // and when it is already effective on the quote date. Sorting by product
@@ -123,7 +123,7 @@ namespace WeltaRia.Data
                         bizParam.Value = string.IsNullOrEmpty(bizSegment) ? string.Empty : bizSegment;
                         priceCommand.Parameters.Add(bizParam);
                     }
-                    else if (SchemaVersion >= DBSchemaVersions.Version2)
+                    else if (SchemaVersion >= DBSchemaVersions.AttributeEffectiveDates)
                     {
                         priceSQL += " AND (EffectiveDate <= @EffectiveDate OR EffectiveDate IS NULL) ORDER BY EffectiveDate DESC";
                     }
@@ -135,7 +135,7 @@ namespace WeltaRia.Data
                     }
 
                     // safe to use the effective date filter here
-                    if (SchemaVersion >= DBSchemaVersions.Version2)
+                    if (SchemaVersion >= DBSchemaVersions.AttributeEffectiveDates)
                     {
                         IDbDataParameter effective = priceCommand.CreateParameter();
                         effective.ParameterName = "@EffectiveDate";
@@ -197,7 +197,7 @@ namespace WeltaRia.Data
                     // The Unicode table is queried without the product group join. The price book,
                     // segment and date filters are added only in the ANSI branch below, so the
                     // Unicode query matches on group, code and both attributes alone.
-                    if (!isUnicode && schemaVersion >= DBSchemaVersions.Version27_Tr74B_Ph11_Release)
+                    if (!isUnicode && schemaVersion >= DBSchemaVersions.PGandBSPricing)
                     {
                         strSQL += "LEFT OUTER JOIN productgroups pg ";
                         strSQL += " ON pg.id = attrpricing.ProdGroupID ";
@@ -222,13 +222,13 @@ namespace WeltaRia.Data
                         DBFactory.AddParameterAnsiString(attrCommand, "@Attr1", attr1 ?? string.Empty, 254, false);
                         DBFactory.AddParameterAnsiString(attrCommand, "@Attr2", attr2 ?? string.Empty, 254, false);
 
-                        if (schemaVersion >= DBSchemaVersions.Version8)
+                        if (schemaVersion >= DBSchemaVersions.PriceBooks)
                         {
                             strSQL += "AND (PriceBook IS NULL OR PriceBook = 0 OR PriceBook = @PriceBook) ";
                             DBFactory.AddParameterInt32(attrCommand, "@PriceBook", priceBook);
                         }
 
-                        if (schemaVersion >= DBSchemaVersions.Version27_Tr74B_Ph11_Release)
+                        if (schemaVersion >= DBSchemaVersions.PGandBSPricing)
                         {
                             strSQL += " AND (BizSegment = @BizSegment OR BizSegment = '' or BizSegment IS NULL) AND (EffectiveDate <= @EffectiveDate OR EffectiveDate is null) " +
                                     "AND (pg.StartQuoteDate <= @EffectiveDate OR pg.StartQuoteDate IS NULL) AND (pg.StopQuoteDate >= @EffectiveDate OR pg.StopQuoteDate IS NULL) " +
@@ -237,12 +237,12 @@ namespace WeltaRia.Data
                                 bizSegment ?? string.Empty,
                                 254, false);
                         }
-                        else if (schemaVersion >= DBSchemaVersions.Version2)
+                        else if (schemaVersion >= DBSchemaVersions.AttributeEffectiveDates)
                         {
                             strSQL += " AND (EffectiveDate <= @EffectiveDate OR EffectiveDate is null) ORDER BY EffectiveDate DESC";
                         }
 
-                        if (schemaVersion >= DBSchemaVersions.Version2)
+                        if (schemaVersion >= DBSchemaVersions.AttributeEffectiveDates)
                         {
                             // Only the date part is passed, so a row effective later on the same
                             // day still matches. The non-attribute lookup above passes the full
@@ -280,12 +280,12 @@ namespace WeltaRia.Data
             PKPriceBookList pbList = new PKPriceBookList();
 
             // Before schema 8 there is no price book table, so an empty list is returned.
-            if (SchemaVersion >= DBSchemaVersions.Version8)
+            if (SchemaVersion >= DBSchemaVersions.PriceBooks)
             {
                 // From schema 55 the books are read from PriceBooksIdentityID instead of
                 // PriceBooks. Both tables must expose the ID and Name columns.
                 string strSQL =
-                    "SELECT * FROM " + (SchemaVersion >= DBSchemaVersions.Version55 ? "PriceBooksIdentityID" : "PriceBooks") +
+                    "SELECT * FROM " + (SchemaVersion >= DBSchemaVersions.PriceBookTablesIdentityID ? "PriceBooksIdentityID" : "PriceBooks") +
                     " ORDER BY ID";
 
                 using (IDbCommand cmd = Connection.CreateCommand())
@@ -334,7 +334,7 @@ namespace WeltaRia.Data
         {
             // Schemas older than 87 have no NomenclatureRole column, so every SQL statement that
             // names it must be guarded by this check.
-            return schemaVersion >= DBSchemaVersions.Version87_EditedBy2020R2Critical;
+            return schemaVersion >= DBSchemaVersions.AnswerHoverStandardStream;
         }
 
         /// <summary>
@@ -565,7 +565,7 @@ namespace WeltaRia.Data
                     // Wrapping answers exist only from schema 66. Layout answers and grille
                     // patterns are gated at 65 and grille apps at 91, so each table is read only
                     // on schemas that have it.
-                    if (eDBSchemaVersion >= DBSchemaVersions.Version66_EditedBy2019R2CloudMXReleaseSprint8)
+                    if (eDBSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
                     {
                         strSQL = "SELECT RuleID, QuestionID, AnswerID, GroupID, GroupOrder, QuestionOrder FROM NomenclatureMappingRulesToWrappingAnswers WHERE VersionID = @VersionID";
 
@@ -593,7 +593,7 @@ namespace WeltaRia.Data
                         }
                     }
 
-                    if (eDBSchemaVersion >= DBSchemaVersions.Version65_EditedBy2019R2CloudSprint7)
+                    if (eDBSchemaVersion >= DBSchemaVersions.EntryDoorGroups)
                     {
                         strSQL = "SELECT RuleID, QuestionID, AnswerID FROM NomenclatureMappingRulesToLayoutAnswers WHERE VersionID = @VersionID";
 
@@ -636,7 +636,7 @@ namespace WeltaRia.Data
                             }
                         }
                     }
-                    if (eDBSchemaVersion >= DBSchemaVersions.Version91_EditedBy2021R2_Release)
+                    if (eDBSchemaVersion >= DBSchemaVersions.NomenclatureMappingRulesToGrilleApps)
                     {
                         strSQL = "SELECT RuleID, GrilleAppID FROM NomenclatureMappingRulesToGrilleApps WHERE VersionID = @VersionID";
 

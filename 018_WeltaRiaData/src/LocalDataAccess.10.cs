@@ -162,9 +162,9 @@ namespace WeltaRia.Data
 
                 ARoom roomObject = GetRoomStandardObject();
 
-                // Room questions exist only from schema v18 onward. On older catalogues, the room
+                // Room questions exist only from schema ScriptNotes onward. On older catalogues, the room
                 // is returned with no questions.
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.v18) this.LoadRoomQuestions(roomObject);
+                if (m_eCurrentSchemaVersion >= DBSchemaVersions.ScriptNotes) this.LoadRoomQuestions(roomObject);
 
                 DataAccessTraceHelper.EndDebugTrace(m_oAppConfig);
                 return roomObject;
@@ -178,9 +178,9 @@ namespace WeltaRia.Data
             QuestionInt oQuestion;
 
             string sSQL = "SELECT Q.QuestionID, Q.Visible, Q.DisplayName, Q.QuestionType, Q.ConvertUOM, Q.QuestionOrder, Q.BackendName, Q.IncludeInAttributeDisplay, Q.DefaultAnswer ";
-            // These consistency columns exist only from schema v33 onward. The read further down
+            // These consistency columns exist only from schema ConsistencyChecks onward. The read further down
             // checks the same version, so selecting them and reading them stay paired.
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.v33) sSQL += ", Q.ConsistencyCheck, Q.ConsistencyCheckLockedForExternal ";
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.ConsistencyChecks) sSQL += ", Q.ConsistencyCheck, Q.ConsistencyCheckLockedForExternal ";
             sSQL += "FROM RoomQuestions Q ORDER BY Q.QuestionOrder";
 
             using (DbCommand comm = ZALDETIA.LocalDataAccess.DBFactory.GetCommand(m_ProviderType, sSQL, pplusConn))
@@ -226,7 +226,7 @@ namespace WeltaRia.Data
                         {
                             oQuestion.DefaultAnswer = (string)oVal;
                         }
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.v33)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.ConsistencyChecks)
                         {
                             oVal = dReader["ConsistencyCheck"];
                             if (oVal != System.DBNull.Value)

@@ -801,7 +801,7 @@ namespace WeltaRia.Data
 			Dictionary<int, NFRCValue2> cachedRetVal = new Dictionary<int, NFRCValue2>();
 
 			//If we're using the new NFRC schema for NFRC ratings
-			if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version20_31)
+			if (m_eCurrentSchemaVersion >= DBSchemaVersions.NewNFRC_Schema)
 			{
 				//Lookup values in database that match our current window
 				NFRCWindow sourceWindow = new NFRCWindow(SourceWindow);

@@ -99,7 +99,7 @@ namespace WeltaRia.Data
                       "                                        ,[ProductConfigurationID] DESC";
             }
 
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.SCHEMA_69)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.CPDInNFRCValues)
             {
                 // New database field "CPD" added to the SQL string and
                 // new clause added to query for # of Q&As that apply
@@ -111,7 +111,7 @@ namespace WeltaRia.Data
                 // ordinal.
                 sql = string.Format(sql, ",[ExtraFields]", replace2, ",9 DESC");
             }
-            else if (m_eCurrentSchemaVersion >= DBSchemaVersions.SCHEMA_53)
+            else if (m_eCurrentSchemaVersion >= DBSchemaVersions.ExtraFieldsInNFRCValues)
             {
                 // New database field added to the SQL string.
                 sql = string.Format(sql, ",[ExtraFields]", string.Empty, string.Empty);
@@ -166,12 +166,12 @@ namespace WeltaRia.Data
                             // ExtraFields exists only from schema 53 on, and CPD only from schema
                             // 69 on; reading either column on an older schema would throw because
                             // the column is not selected.
-                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.SCHEMA_53 && (!Convert.IsDBNull(reader["ExtraFields"])))
+                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.ExtraFieldsInNFRCValues && (!Convert.IsDBNull(reader["ExtraFields"])))
                             {
                                 sExtraFields = reader["ExtraFields"].ToString();
                             }
 
-                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.SCHEMA_69 && (!Convert.IsDBNull(reader["CPD"])))
+                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.CPDInNFRCValues && (!Convert.IsDBNull(reader["CPD"])))
                             {
                                 cpd = reader["CPD"].ToString();
                             }
@@ -345,7 +345,7 @@ namespace WeltaRia.Data
 
             // Null is returned when the schema is older than 31 or when no ID list is given, so
             // callers must handle a null list.
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.SCHEMA_31 && GroupIDList != null)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.NFRC && GroupIDList != null)
             {
                 if (UseNfrcDiskCache())
                 {
@@ -615,7 +615,7 @@ namespace WeltaRia.Data
         {
             // Item master extracts exist only from schema 30 on; older schemas return null without
             // querying.
-            if (m_eCurrentSchemaVersion < DBSchemaVersions.SCHEMA_30)
+            if (m_eCurrentSchemaVersion < DBSchemaVersions.ItemMasterExtracts)
                 return null;
 
             ItemMasterExtract retVal = null;
@@ -625,7 +625,7 @@ namespace WeltaRia.Data
             SQL.AppendLine("SELECT IME.ID, IME.Code, IME.Cost, IME.LaborCost, IME.OverheadCost, IME.Volume,");
             SQL.AppendLine("IME.Weight, IME.WasteFactor, IME.SpecialOrder, IME.GroupID, IGE.Name");
 
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.SCHEMA_80)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.ExtraFields)
             {
                 SQL.AppendLine(", IME.Field1, IME.Field2");
             }
@@ -662,7 +662,7 @@ namespace WeltaRia.Data
                             retVal.WasteFactor = float.Parse(da["WasteFactor"].ToString());
                             retVal.Weight = float.Parse(da["Weight"].ToString());
 
-                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.SCHEMA_80)
+                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.ExtraFields)
                             {
                                 retVal.ExtraField1 = da["Field1"] != DBNull.Value ? da["Field1"].ToString() : string.Empty;
                                 retVal.ExtraField2 = da["Field2"] != DBNull.Value ? da["Field2"].ToString() : string.Empty;
@@ -697,7 +697,7 @@ namespace WeltaRia.Data
             o_DimensionGroup.DisplayName = "Dimensions";
             o_DimensionGroup.GroupID = 1;
 
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.SCHEMA_32)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.WindowDimensionGroups)
             {
                 StringBuilder SQL = null;
                 SQL = new StringBuilder();
@@ -768,7 +768,7 @@ namespace WeltaRia.Data
 
             // The non-short-circuit & evaluates both conditions; the group is read only for local
             // data on schema 63 or later.
-            if (ePKDataMethod == PKDataMethods.Local & m_eCurrentSchemaVersion >= DBSchemaVersions.SCHEMA_63)
+            if (ePKDataMethod == PKDataMethods.Local & m_eCurrentSchemaVersion >= DBSchemaVersions.GrilleStandardization)
             {
                 StringBuilder SQL = null;
                 SQL = new StringBuilder();

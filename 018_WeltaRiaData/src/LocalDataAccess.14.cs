@@ -659,7 +659,7 @@ namespace WeltaRia.Data
         public ALook<ABaseLook, IStandardSizeRecommendation, IStandardSizeRecommendationAward, IStandardSizeRecommendationCollection> LoadLook(Guid layoutAnswerID)
         {
             // changed to use new system of AppConfig to determine this, we don't need to do anything with the database
-            if (m_eCurrentSchemaVersion < WeltaRia.DBSchemaVersions.Version470 || this.m_oAppConfig.AllowLooks == false)
+            if (m_eCurrentSchemaVersion < WeltaRia.DBSchemaVersions.Looks || this.m_oAppConfig.AllowLooks == false)
             {
                 return null;
             }
@@ -668,7 +668,7 @@ namespace WeltaRia.Data
 
         public List<IStandardSizeRecommendationAward> LoadAwards()
         {
-            if (m_eCurrentSchemaVersion < WeltaRia.DBSchemaVersions.Version480 || this.m_oAppConfig.AllowLooks == false)
+            if (m_eCurrentSchemaVersion < WeltaRia.DBSchemaVersions.StandardSizeRecAwards || this.m_oAppConfig.AllowLooks == false)
             {
                 return null;
             }

@@ -132,7 +132,7 @@ public partial class LocalDataAccess
       string isMsgId = string.Empty;
 
       // Schemas older than version 74 skip the query and always return an empty string.
-      if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion74)
+      if (m_eCurrentSchemaVersion >= DBSchemaVersions.UITranslations)
       {
          string selectStr = "SELECT ID FROM StandardPKMessages WHERE DisplayMessage = @DisplayMsssage";
          using (var cmd = DBFactory.GetCommand(m_ProviderType, selectStr, pplusConn))

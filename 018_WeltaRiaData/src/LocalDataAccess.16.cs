@@ -127,14 +127,14 @@ namespace WeltaRia.Data
 
                 // A clone takes its settings from the original.
                 m_eCurrentSchemaVersion = SchemaVersion ?? GetDBSchema(pplusConn);
-                if (IsClone || m_eCurrentSchemaVersion < DBSchemaVersions.Version42 || !LoadMeasurementType(ref m_eBackendType))
+                if (IsClone || m_eCurrentSchemaVersion < DBSchemaVersions.DatabaseBasedMeasurementType || !LoadMeasurementType(ref m_eBackendType))
                 {
                     m_eBackendType = BackendType;
                 }
                 if (!IsClone)
                 {
                     m_sBizSegmentCode = (m_oQuote != null && m_oQuote.BusinessSegment > 0) ? GetBusinessSegmentCode(m_oQuote.BusinessSegment) : "";
-                    m_bEnableTranslator = EnableTranslator && m_eCurrentSchemaVersion >= DBSchemaVersions.Version9;
+                    m_bEnableTranslator = EnableTranslator && m_eCurrentSchemaVersion >= DBSchemaVersions.Translations;
                     if (m_bEnableTranslator)
                     {
                         m_oTranslator = new Translator(sDataBaseLocation, false, m_sCenterPointDB);
@@ -226,7 +226,7 @@ namespace WeltaRia.Data
         }
 
         /// <summary>
-        /// Schemas before Version37 are never PK vendor databases; later ones say so in the Published template setting.
+        /// Schemas before TemplateSettings are never PK vendor databases; later ones say so in the Published template setting.
         /// </summary>
         public bool IsPKVendorDatabase
         {
@@ -234,7 +234,7 @@ namespace WeltaRia.Data
             {
                 if (m_IsPKVendorDB == null)
                 {
-                    m_IsPKVendorDB = m_eCurrentSchemaVersion >= DBSchemaVersions.Version37
+                    m_IsPKVendorDB = m_eCurrentSchemaVersion >= DBSchemaVersions.TemplateSettings
                         && Convert.ToString(ExecuteScalar("select Value from TemplateSettings where Name = @NAME", "@NAME", "Published")) == "1";
                 }
                 return m_IsPKVendorDB.Value;

@@ -682,13 +682,13 @@ namespace WeltaRia.Data
 
             // Each optional column is read only when the schema version is high enough to contain
             // it. Reading it on an older schema would throw for a missing column.
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion3)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.IncludeInAttributeDisplay)
             {
                 if (reader["IncludeInAttributeDisplay"] != DBNull.Value)
                     d.IncludeInAttributeDisplay = Convert.ToBoolean(reader["IncludeInAttributeDisplay"]);
             }
 
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion33)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.ConsistencyChecks)
             {
                 if (reader["ConsistencyCheck"] != DBNull.Value)
                     d.CheckConsistency = Convert.ToBoolean(reader["ConsistencyCheck"]);
@@ -696,7 +696,7 @@ namespace WeltaRia.Data
                     d.InconsistencyCheckLocked = Convert.ToBoolean(reader["ConsistencyCheckLockedForExternal"]);
             }
 
-            if (LoadRequireAllUnits && m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion10)
+            if (LoadRequireAllUnits && m_eCurrentSchemaVersion >= DBSchemaVersions.HelpImages)
                 if (reader["RequireAllUnitsInWindowSetSelected"] != DBNull.Value)
                     d.RequireAllUnitsInWindowSetSelected = Convert.ToBoolean(reader["RequireAllUnitsInWindowSetSelected"]);
 
@@ -714,19 +714,19 @@ namespace WeltaRia.Data
                 d.BackendName = reader["DisplayName"].ToString();
             }
 
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion14)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.DimensionStopTypes)
             {
                 if (reader["UnansweredStopType"] != DBNull.Value)
                     d.UnansweredStopType = (StopTypeEnum)Convert.ToInt32(reader["UnansweredStopType"]);
             }
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion25)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.ShowAlternateUOM)
             {
                 if (reader["ShowAlternateUOM"] != DBNull.Value)
                     d.ShowAlternateUOM = Convert.ToBoolean(reader["ShowAlternateUOM"]);
             }
 
             // dimension infolinks
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion66)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
             {
                 DataAccessStatic.AddInfoLinks(d, reader, eTranslationTable, d.DimensionID.ToString(), m_bEnableTranslator, m_oTranslator);
             }
@@ -765,7 +765,7 @@ namespace WeltaRia.Data
 
                 dimension.Answers.Add(answer);
 
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion10)
+                if (m_eCurrentSchemaVersion >= DBSchemaVersions.HelpImages)
                 {
                     if (row["HelpImage"] != DBNull.Value) answer.HelpImage = (string)row["HelpImage"];
                     if (row["HelpDescription"] != DBNull.Value) answer.HelpDescription = (string)row["HelpDescription"];

@@ -104,9 +104,9 @@ namespace WeltaRia.Data
                         // Extra columns exist only in newer schemas. The same version checks guard
                         // the reads below, so the reader never asks for a column that was not
                         // selected.
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_6)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.AutoPK1)
                             cSQL += ", ShapeID, ProductTypeID, SeriesID, ProductConfigurationID, BaseProductTypeID, ObjectTypeID";
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_54)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.WindowSetFlankerCallSizeAvailability)
                             cSQL += ", FlankerCallSizeAvailability";
                         cSQL += " from windowsets where windowsetid = " + WSID.ToString();
 
@@ -125,7 +125,7 @@ namespace WeltaRia.Data
                                     cName = dr["Name"].ToString();
                                     iTreeID = System.Convert.ToInt32(dr["TreeID"]);
 
-                                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_6)
+                                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.AutoPK1)
                                     {
                                         ProductConfigurationID = dr["ProductConfigurationID"];
                                         ShapeID = dr["ShapeID"];
@@ -141,7 +141,7 @@ namespace WeltaRia.Data
                                     allowCenterStack = System.Convert.ToBoolean(System.Convert.ToInt32(dr["CenterStack"]));
                                     chkStandard = dr["MullsDefineStandard"];
 
-                                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_54)
+                                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.WindowSetFlankerCallSizeAvailability)
                                     {
                                         // A NULL flanker availability keeps the default,
                                         // NonFlankerSizeAvailable.
@@ -168,7 +168,7 @@ namespace WeltaRia.Data
                             oWS.Name = DataAccessStatic.Translate(cName, TranslationTables.WindowSets, oWS.WSID.ToString(), "Name", m_bEnableTranslator, m_oTranslator);
                             oWS.TreeID = iTreeID;
 
-                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_6)
+                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.AutoPK1)
                             {
                                 if (ProductConfigurationID != DBNull.Value)
                                 {
@@ -224,7 +224,7 @@ namespace WeltaRia.Data
                                     oWS.Stackable = (GetWindowSetInclusionCount(WSID) != 0);
                             }
 
-                            if ((m_oAppConfig != null && m_oAppConfig.UseProductGroupDates) && (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_4))
+                            if ((m_oAppConfig != null && m_oAppConfig.UseProductGroupDates) && (m_eCurrentSchemaVersion >= DBSchemaVersions.TreeTokens))
                             {
                                 if (oWS.ObjectType == WindowObjectTypes.WindowSet)
                                 {

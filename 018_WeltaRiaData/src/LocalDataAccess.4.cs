@@ -70,7 +70,7 @@ namespace WeltaRia.Data
                     // The join to productgroups is needed because the quote-date filters and
                     // ordering below refer to pg columns; the same version check guards both, so
                     // they must change together.
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.DataVersion27)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.PGandBSPricing)
                     {
                         // The StartQuoteDate and StopQuoteDate columns of the product groups are used,
                         // so dimattrpricing and productgroups are joined by ProductGroupID.
@@ -109,7 +109,7 @@ namespace WeltaRia.Data
                         oCmd.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@TotalWidthAndHeight", TotalDimensions));
                     }
 
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.DataVersion27)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.PGandBSPricing)
                     {
                         // Rows with an empty or null segment match every segment, so a
                         // segment-specific row and a generic row can both qualify; the ordering
@@ -127,7 +127,7 @@ namespace WeltaRia.Data
                         oCmd.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@StartQuoteDate", EffectiveOrCurrentDate));
                         oCmd.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@StopQuoteDate", EffectiveOrCurrentDate));
                     }
-                    else if (m_eCurrentSchemaVersion >= DBSchemaVersions.DataVersion2)
+                    else if (m_eCurrentSchemaVersion >= DBSchemaVersions.AttributeEffectiveDates)
                     {
                         // include the Date Columns
                         string faEQ = " and (EffectiveDate <= ? or EffectiveDate is null) ";

@@ -85,10 +85,10 @@ namespace WeltaRia.Data
                     if (ePKDataMethod == PKDataMethods.Database)
                     {
                         string cmd1String = "select Moniker, WrapID";
-                        // ObjectTypeID is selected only from schema version6 on, because older
+                        // ObjectTypeID is selected only from schema AutoPK1 on, because older
                         // databases do not have that column. The same version check guards the
                         // read further down.
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.version6)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.AutoPK1)
                         {
                             cmd1String += ", ObjectTypeID";
                         }
@@ -122,7 +122,7 @@ namespace WeltaRia.Data
                                 if (oWrapID != System.DBNull.Value)
                                     ((AWindow)ClassByteArray).WrapID = Convert.ToInt32(oWrapID);
 
-                                if (m_eCurrentSchemaVersion >= DBSchemaVersions.version6)
+                                if (m_eCurrentSchemaVersion >= DBSchemaVersions.AutoPK1)
                                 {
                                     oWrapID = r["ObjectTypeID"];
                                     if (oWrapID != System.DBNull.Value)
@@ -414,8 +414,8 @@ namespace WeltaRia.Data
         private bool DimPricingTotalWidthAndHeightColumnExists()
         {
             bool oResult = true;
-            // From version2 on, the column is taken to exist. Only older schemas are probed.
-            if (m_eCurrentSchemaVersion < DBSchemaVersions.version2)
+            // From AttributeEffectiveDates on, the column is taken to exist. Only older schemas are probed.
+            if (m_eCurrentSchemaVersion < DBSchemaVersions.AttributeEffectiveDates)
             {
                 try
                 {
@@ -901,9 +901,9 @@ namespace WeltaRia.Data
 
             string bizSegmentCode = "";
 
-            // Business segments exist only from schema version27. Older schemas return an empty
+            // Business segments exist only from schema PGandBSPricing. Older schemas return an empty
             // code.
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.version27)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.PGandBSPricing)
             {
                 // If this version has an exception or something related to there not being a businesssegments table,
                 // we'll just ignore it.

@@ -113,11 +113,11 @@ namespace WeltaRia.Data
 			// reads a column must match the one that selected it, or the DataRow lookup throws.
 			string sPconnREQ = @"" +
 				"SELECT WrappingQuestions.*, WrappingQuestionGroups.groupname, WrappingQuestionGroups.backendname as groupbackendname, WrappingQuestionGroups.GroupOrder, DefaultAnswer ";
-			if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_3_2)
+			if (m_eCurrentSchemaVersion >= DBSchemaVersions.DefaultExpandedState)
 				sPconnREQ += @", WrappingQuestionGroups.DefaultExpandedState ";
-			if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_5_3)
+			if (m_eCurrentSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
 				sPconnREQ += DataAccessStatic.AddInfoLinksSelect(@"WrappingQuestionGroups");
-			if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_5_3)
+			if (m_eCurrentSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
 				sPconnREQ += DataAccessStatic.AddInfoLinksSelect(@"WrappingQuestions");
 			sPconnREQ += @"FROM (WrappingQuestionGroups INNER JOIN WrappingQuestions ON WrappingQuestionGroups.GroupID = WrappingQuestions.GroupID) INNER JOIN WrapToQuestions ON WrappingQuestions.QuestionID = WrapToQuestions.QuestionID ";
 			// BRID 13211 Add Ability to order questions
@@ -179,11 +179,11 @@ namespace WeltaRia.Data
 								sGroupName = (string)DR["GroupName"];
 							
 								// Added Default state to Question Group
-								if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_3_2)
+								if (m_eCurrentSchemaVersion >= DBSchemaVersions.DefaultExpandedState)
 									QG.CurrentState = (ExpandedState)(DR["DefaultExpandedState"] == DBNull.Value ? 0 : Convert.ToInt32(DR["DefaultExpandedState"]));
 						
 								// Added Questions and Answers multiple localized documents links
-								if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_5_3)
+								if (m_eCurrentSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
 									DataAccessStatic.AddInfoLinks(@"WrappingQuestionGroups", QG, DR, TranslationTables.WrappingQuestionGroups, QG.ID.ToString(), m_bEnableTranslator, m_oTranslator);
 							}
 
@@ -209,11 +209,11 @@ namespace WeltaRia.Data
 
 							oQuestion.BackendName = (string)DR["BackendName"];
 							//BRID 13210 Add Attribute display indicator to wrapping questions
-							if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_2_2 && !DR.IsNull("IncludeInAttributeDisplay"))
+							if (m_eCurrentSchemaVersion >= DBSchemaVersions.IncludeInAttributeDisplay && !DR.IsNull("IncludeInAttributeDisplay"))
 								oQuestion.IncludeInAttributeDisplay = Convert.ToBoolean(DR["IncludeInAttributeDisplay"]);
 
-							// Added SchemaVersion_3_0
-							if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_3_0)
+							// Added ConsistencyChecks
+							if (m_eCurrentSchemaVersion >= DBSchemaVersions.ConsistencyChecks)
 							{
 								if (!DR.IsNull("ConsistencyCheck"))
 									oQuestion.CheckConsistency = Convert.ToBoolean(DR["ConsistencyCheck"]);
@@ -243,8 +243,8 @@ namespace WeltaRia.Data
 							catch { }
 
 							// AllowDrawingPreview is only selected by WrappingQuestions.* and is
-							// read only from schema 5.3 onward.
-							if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_5_3 && !(DR["AllowDrawingPreview"] == DBNull.Value))
+							// read only from schema 66 onward.
+							if (m_eCurrentSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering && !(DR["AllowDrawingPreview"] == DBNull.Value))
 								oQuestion.AllowDrawingPreview = Convert.ToBoolean(DR["AllowDrawingPreview"]);
 
 							// note - right now, we have no DB mechanism to determine which wrapping questions
@@ -253,7 +253,7 @@ namespace WeltaRia.Data
 							oQuestion.CommonLogicValue = CommonLogicValues.Normal;
 
 							// Added Questions and Answers multiple localized documents links
-							if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_5_3)
+							if (m_eCurrentSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
 								DataAccessStatic.AddInfoLinks(@"WrappingQuestions", oQuestion, DR, TranslationTables.WrappingQuestions, oQuestion.QuestionID.ToString(), m_bEnableTranslator, m_oTranslator);
 
 							// Runs one answer query per question while the outer DataSet is
@@ -295,7 +295,7 @@ namespace WeltaRia.Data
 
 			string sSelectClause = "SELECT WrappingAnswers.* ";
 
-			if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_5_3)
+			if (m_eCurrentSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
 				sSelectClause += DataAccessStatic.AddInfoLinksSelect(@"WrappingAnswers");
 
 			if (DataAccessStatic.HasAnswerHoverText(m_eCurrentSchemaVersion))
@@ -357,7 +357,7 @@ namespace WeltaRia.Data
 								m_bEnableTranslator, m_oTranslator);
 
 							// Added Questions and Answers multiple localized documents links
-							if (m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_5_3)
+							if (m_eCurrentSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
 								DataAccessStatic.AddInfoLinks(@"WrappingAnswers", answer, DR, TranslationTables.WrappingAnswers, answer.ID.ToString(), m_bEnableTranslator, m_oTranslator);
 
 							// BackendName falls back to the untranslated DisplayName, so matching
@@ -423,9 +423,9 @@ namespace WeltaRia.Data
 
 		public LimitationValueList GetLimitationValues(int SeriesID, ProductTypes PType, WindowTypes Shape, ProductTypes BasePType, ProductConfigurations PConf, bool InternalUser)
 		{
-			// Schemas before 1.3 have no limitation tables. An empty list is returned and nothing
+			// Schemas before 6 have no limitation tables. An empty list is returned and nothing
 			// is cached.
-			if (m_eCurrentSchemaVersion < DBSchemaVersions.SchemaVersion_1_3)
+			if (m_eCurrentSchemaVersion < DBSchemaVersions.AutoPK1)
 			{
 				return new LimitationValueList();
 			}
@@ -504,7 +504,7 @@ namespace WeltaRia.Data
 		/// </summary>
 		public CallWidthToCallHeightList GetWindowCallSizeAnswers(string ShortDescription)
 		{
-			if (m_eCurrentSchemaVersion < DBSchemaVersions.SchemaVersion_1_3)
+			if (m_eCurrentSchemaVersion < DBSchemaVersions.AutoPK1)
 			{
 				return new CallWidthToCallHeightList();
 			}
@@ -517,7 +517,7 @@ namespace WeltaRia.Data
 					callSizeAnswersList = new CallWidthToCallHeightList();
 					// MeetsEgress exists from schema 5.7. The same flag decides both whether the
 					// column is selected and whether dr[2] is read.
-					var isEgressEnabled = m_eCurrentSchemaVersion >= DBSchemaVersions.SchemaVersion_5_7; // BRID75234
+					var isEgressEnabled = m_eCurrentSchemaVersion >= DBSchemaVersions.WindowCallSizeMeetsEgress; // BRID75234
 
 					string sSQL = "SELECT CallHeightAnswerID, CallWidthAnswerID" +
 								  (isEgressEnabled ? ", MeetsEgress" : string.Empty) +
@@ -558,7 +558,7 @@ namespace WeltaRia.Data
 		{
 			// Windowset call sizes need schema 6.3. This is a later version than the other
 			// call-size tables.
-			if (m_eCurrentSchemaVersion < DBSchemaVersions.SchemaVersion_6_3)
+			if (m_eCurrentSchemaVersion < DBSchemaVersions.WindowsetCallSizes)
 			{
 				return new WeltaRia.CallWidthToCallHeightList();
 			}
@@ -600,7 +600,7 @@ namespace WeltaRia.Data
 
 		public DimensionAnswerTargetValueList GetWindowExtraDimensionCallSizeAnswers(string ShortDescription, MeasurementTypes TargetDimensionKind)
 		{
-			if (m_eCurrentSchemaVersion < DBSchemaVersions.SchemaVersion_1_3)
+			if (m_eCurrentSchemaVersion < DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
 			{
 				return new DimensionAnswerTargetValueList();
 			}
@@ -677,7 +677,7 @@ namespace WeltaRia.Data
 		public DrawingOffsetList GetDrawingOffsets(int SeriesID, ProductTypes PType, WindowTypes Shape, ProductTypes BasePType, ProductConfigurations PConf)
 		{
 			// Drawing offsets need schema 1.4. Older databases get an empty list.
-			if (m_eCurrentSchemaVersion < DBSchemaVersions.SchemaVersion_1_4)
+			if (m_eCurrentSchemaVersion < DBSchemaVersions.DrawingOffsets)
 			{
 				return new DrawingOffsetList();
 			}

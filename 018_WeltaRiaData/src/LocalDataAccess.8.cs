@@ -255,7 +255,7 @@ namespace WeltaRia.Data
 			// Older schemas have no WindowStandardGroups filter columns, so the query falls back
 			// to filtering by WID alone and the series, product, shape and configuration arguments
 			// are ignored.
-			if(this.m_eCurrentSchemaVersion>=DBSchemaVersions.ParadigmPlus_V_429_PP_456)
+			if(this.m_eCurrentSchemaVersion>=DBSchemaVersions.GrilleQuestionGroup)
 			{
 				// A group with a null ProductConfigID applies to every configuration, so it
 				// matches whatever ProductConfigID is passed in.

@@ -30,10 +30,10 @@ namespace WeltaRia.Data
         /// </summary>
         private void LoadMullAnswers(Mull mull, int WSID, MullOrientations type, bool bUseProductGroups, ProductGroupKey oProductGroupKey)
         {
-            // The extended structure needs both the config flag and a schema of Release_3_7 or
+            // The extended structure needs both the config flag and a schema of ExtendedMulls or
             // later. When both hold, that loader does all the work and this method returns before
             // any trace is started. No EndDebugTrace is therefore needed on this path.
-            if (m_oAppConfig.UseExtendedMullDatabaseStructure && m_eCurrentSchemaVersion >= DBSchemaVersions.Release_3_7)
+            if (m_oAppConfig.UseExtendedMullDatabaseStructure && m_eCurrentSchemaVersion >= DBSchemaVersions.ExtendedMulls)
             {
                 LoadExtensibleMullOptions(mull, WSID, type, bUseProductGroups, oProductGroupKey);
                 return;
@@ -275,9 +275,9 @@ namespace WeltaRia.Data
 
                             // Populate the HelpImage
                             // Version 48
-                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Release_4_0Plus)
+                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.MullHelpImages)
                             {
-                                // HelpImage and HelpDescription exist only from Release_4_0Plus
+                                // HelpImage and HelpDescription exist only from MullHelpImages
                                 // onward. Reading them on an older schema would throw, so the
                                 // version check must come first. When null, both stay at their
                                 // defaults.

@@ -382,7 +382,7 @@ namespace WeltaRia.Data
 			{
 				// Schemas below version 43 have no BrandDependencies table and always yield an
 				// empty list.
-				if (m_eCurrentSchemaVersion >= DBSchemaVersions.VERSION_43)
+				if (m_eCurrentSchemaVersion >= DBSchemaVersions.WrapperPKFramework)
 				{
 					// This obviously needs to run on version 43 or above.
 					// Pass the migration task - if you get the missing BrandDependencies error on a 43+ db version
@@ -865,7 +865,7 @@ namespace WeltaRia.Data
 				string msel = "";
 				// The XMLComp column exists only from schema version 28, so older schemas select
 				// XML alone.
-				if (m_eCurrentSchemaVersion >= DBSchemaVersions.VERSION_28)
+				if (m_eCurrentSchemaVersion >= DBSchemaVersions.FullyConfiguredQuickCodes)
 					msel = "select XML, XMLComp from FullyConfiguredQuickCodes where ID = '" + code.ID.ToString() + "'";
 				else
 					msel = "select XML from FullyConfiguredQuickCodes where ID = '" + code.ID.ToString() + "'";
@@ -883,7 +883,7 @@ namespace WeltaRia.Data
 							{
 								xmlString = (String)dr["XML"];
 							}
-							else if (m_eCurrentSchemaVersion >= DBSchemaVersions.VERSION_28 && dr["XMLComp"] != DBNull.Value)
+							else if (m_eCurrentSchemaVersion >= DBSchemaVersions.FullyConfiguredQuickCodes && dr["XMLComp"] != DBNull.Value)
 							{
 								xmlString = Zip.UnZipData((byte[])dr["XMLComp"]);
 							}
@@ -931,7 +931,7 @@ namespace WeltaRia.Data
 		DataAccessTraceHelper.AddDebugTrace(m_oAppConfig, m_cTracePrefix, "GetQuickCodeDrawing");
 		// Returns null when code is null or the schema is below version 35; the Drawing column is
 		// only queried from version 35.
-		if (code != null && m_eCurrentSchemaVersion >= DBSchemaVersions.VERSION_35)
+		if (code != null && m_eCurrentSchemaVersion >= DBSchemaVersions.ProductSelectionQuickCodesAndImages)
 		{
 			// Only the database read is locked; the trace calls run outside the lock.
 			lock (m_oLocker)

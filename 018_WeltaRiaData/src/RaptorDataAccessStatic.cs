@@ -119,9 +119,9 @@ namespace WeltaRia.Data
         public static RaptorDBAttributeSchemaVersion GetSchemaVersion(ARaptorDBString RaptorDB)
         {
             //assume version 0 - i.e. no value.
-            RaptorDBAttributeSchemaVersion sResult = RaptorDBAttributeSchemaVersion.Version0;
+            RaptorDBAttributeSchemaVersion sResult = RaptorDBAttributeSchemaVersion.Initial;
             string sValue;
-            // A missing or empty value means Version0. A value that is not an enum name makes
+            // A missing or empty value means Initial. A value that is not an enum name makes
             // Enum.Parse throw.
             RaptorDB.Get(ms_AttributeSchemaVersionKey, out sValue); //will return null if no value.
             if (!String.IsNullOrEmpty(sValue))

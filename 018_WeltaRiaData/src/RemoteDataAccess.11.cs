@@ -18,7 +18,7 @@ namespace WeltaRia.Data
         /// </summary>
         public CallWidthToCallHeightList GetWindowCallSizeAnswers(string ShortDescription)
         {
-            if (m_eCurrentSchemaVersion < DBSchemaVersions.Version_6)
+            if (m_eCurrentSchemaVersion < DBSchemaVersions.AutoPK1)
                 return new CallWidthToCallHeightList();
 
             // The lock serialises the cache lookup with its fill, so two callers with the same
@@ -36,7 +36,7 @@ namespace WeltaRia.Data
                     {
                         // The MeetsEgress column is read only from version 58. The text query
                         // below asks for it only then, and row reading checks the same flag.
-                        bool hasMeetsEgress = (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_58);
+                        bool hasMeetsEgress = (m_eCurrentSchemaVersion >= DBSchemaVersions.WindowCallSizeMeetsEgress);
                         using (var oCommand = new SqlCommand())
                         {
                             oCommand.Connection = conn;
@@ -44,7 +44,7 @@ namespace WeltaRia.Data
                             // From version 44 a stored procedure replaces the inline SQL. Both
                             // paths must return the CallHeightAnswerID and CallWidthAnswerID
                             // columns.
-                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_44)
+                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                             {
                                 oCommand.CommandText = "GetWindowCallSizeAnswers";
                                 oCommand.CommandType = CommandType.StoredProcedure;
@@ -100,7 +100,7 @@ namespace WeltaRia.Data
         {
             // Windowset answers exist only from version 67. Older databases get an uncached empty
             // list.
-            if (m_eCurrentSchemaVersion < DBSchemaVersions.Version_67)
+            if (m_eCurrentSchemaVersion < DBSchemaVersions.WindowsetCallSizes)
                 return new CallWidthToCallHeightList();
 
             lock (m_sLocker)
@@ -159,7 +159,7 @@ namespace WeltaRia.Data
                     {
                         // Below version 66 no query runs, but the empty list is still cached under
                         // the key, so later calls return it directly.
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_66)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
                         {
                             var command = new SqlCommand("GetWindowExtraDimensionCallSizeAnswers", oConnection) {CommandType = CommandType.StoredProcedure};
 
@@ -209,7 +209,7 @@ namespace WeltaRia.Data
         public DrawingOffsetList GetDrawingOffsets(int SeriesID, ProductTypes PType, WindowTypes Shape, ProductTypes BasePType, ProductConfigurations PConf)
         {
             // Offsets need version 7 or later. Earlier versions get an uncached empty list.
-            if (m_eCurrentSchemaVersion < DBSchemaVersions.Version_7)
+            if (m_eCurrentSchemaVersion < DBSchemaVersions.DrawingOffsets)
                 return new DrawingOffsetList();
 
             lock (m_sLocker)
@@ -237,7 +237,7 @@ namespace WeltaRia.Data
                     using (SqlConnection oConnection = GetSQLConnection())
                     {
                         SqlCommand command;
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_44)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                         {
                             command = new SqlCommand("GetDrawingOffsets", oConnection);
                             command.CommandType = CommandType.StoredProcedure;
@@ -340,7 +340,7 @@ namespace WeltaRia.Data
             {
                 SqlCommand cmdQuestions;
 
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_44)
+                if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                 {
                     cmdQuestions = new SqlCommand("GetWrappingQuestions", conn);
                     cmdQuestions.CommandType = CommandType.StoredProcedure;
@@ -351,11 +351,11 @@ namespace WeltaRia.Data
                     // consecutive, because grouping below detects a group only by a change in
                     // GroupName.
                     string sSQL = "SELECT WrappingQuestions.*,WrappingQuestionGroups.groupname, WrappingQuestionGroups.backendname as groupbackendname, DefaultAnswer, WrappingQuestionGroups.GroupOrder, WrappingQuestionGroups.GroupID ";
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_3)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.IncludeInAttributeDisplay)
                     {
                         sSQL += ", IncludeInAttributeDisplay ";
                     }
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_15)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.DefaultExpandedState)
                     {
                         sSQL += ", WrappingQuestionGroups.DefaultExpandedState ";
                     }
@@ -400,7 +400,7 @@ namespace WeltaRia.Data
                         oGroup.Name = DataAccessStatic.Translate(Convert.ToString(readAttributes["GroupName"]), TranslationTables.WrappingQuestionGroups, oGroup.ID.ToString(),
                             "GroupName", m_bEnableTranslator, m_oTranslator);
 
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_66)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
                         {
                             DataAccessStatic.AddInfoLinks("WrappingQuestionGroups", oGroup, readAttributes, TranslationTables.WrappingQuestionGroups,
                                 oGroup.ID.ToString(), m_bEnableTranslator, m_oTranslator);
@@ -411,7 +411,7 @@ namespace WeltaRia.Data
 
 
                         sLastGroup = Convert.ToString(readAttributes["GroupName"]);
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_15)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.DefaultExpandedState)
                         {
                             // DefaultExpandedState is read as a byte. Any other column type would
                             // fail the unboxing cast.
@@ -429,7 +429,7 @@ namespace WeltaRia.Data
                     oQuestion.DisplayName = DataAccessStatic.Translate(Convert.ToString(readAttributes["DisplayName"]), TranslationTables.WrappingQuestions,
                         oQuestion.QuestionID.ToString(), "DisplayName", this.m_bEnableTranslator, this.m_oTranslator);
 
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_66)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
                     {
                         DataAccessStatic.AddInfoLinks(oQuestion, readAttributes, TranslationTables.WrappingQuestions,
                             oQuestion.QuestionID.ToString(), m_bEnableTranslator, m_oTranslator);
@@ -443,12 +443,12 @@ namespace WeltaRia.Data
                     {
                         oQuestion.DefaultAnswer = (string)readAttributes["DefaultAnswer"];
                     }
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_3 && readAttributes["IncludeInAttributeDisplay"] != DBNull.Value)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.IncludeInAttributeDisplay && readAttributes["IncludeInAttributeDisplay"] != DBNull.Value)
                     {
                         oQuestion.IncludeInAttributeDisplay = Convert.ToBoolean(readAttributes["IncludeInAttributeDisplay"]);
                     }
 
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_33)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.ConsistencyChecks)
                     {
                         if (readAttributes["ConsistencyCheck"] != DBNull.Value)
                             oQuestion.CheckConsistency = Convert.ToBoolean(readAttributes["ConsistencyCheck"]);
@@ -475,7 +475,7 @@ namespace WeltaRia.Data
                     }
                     catch { }
 
-                    if ((m_eCurrentSchemaVersion >= DBSchemaVersions.Version_66) && (readAttributes["AllowDrawingPreview"] != DBNull.Value))
+                    if ((m_eCurrentSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering) && (readAttributes["AllowDrawingPreview"] != DBNull.Value))
                     {
                         oQuestion.AllowDrawingPreview = Convert.ToBoolean(readAttributes["AllowDrawingPreview"]);
                     }
@@ -527,7 +527,7 @@ namespace WeltaRia.Data
 
             using (SqlConnection conn = GetSQLConnection())
             {
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_44)
+                if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                 {
                     cmdAnswers = new SqlCommand("LoadWrapAnswers", conn);
                     cmdAnswers.CommandType = CommandType.StoredProcedure;
@@ -636,7 +636,7 @@ namespace WeltaRia.Data
                             }
                         }
 
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_66)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
                         {
                             DataAccessStatic.AddInfoLinks(oAnswer, readAttributes, TranslationTables.WrappingAnswers, oAnswer.ID.ToString(),
                                 m_bEnableTranslator, m_oTranslator);
@@ -773,7 +773,7 @@ namespace WeltaRia.Data
             SqlCommand cmd = null;
             string sBizSegmentCode = "";
 
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_44)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
             {
                 cmd = new SqlCommand("GetBusinessSegmentCode", pplusConn);
                 cmd.CommandType = CommandType.StoredProcedure;
@@ -782,7 +782,7 @@ namespace WeltaRia.Data
                 oParam.Value = bizSegmentID;
                 cmd.Parameters.Add(oParam);
             }
-            else if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_27)
+            else if (m_eCurrentSchemaVersion >= DBSchemaVersions.PGandBSPricing)
             {
                 // Here the ID is an int, so the concatenated SQL holds only digits.
                 cmd = new SqlCommand("select Code from businesssegments where id = " + bizSegmentID.ToString(), pplusConn);

@@ -57,11 +57,11 @@ namespace WeltaRia.Data
 		{
 			lock (m_sLocker)
 			{
-				// Databases older than QAndA_Version get a room with no questions at all.
+				// Databases older than ScriptNotes get a room with no questions at all.
 				ARoom oRoom = GetRoomStandardObject();
 
 				// load room questions
-				if (m_eCurrentSchemaVersion >= DBSchemaVersions.QAndA_Version)
+				if (m_eCurrentSchemaVersion >= DBSchemaVersions.ScriptNotes)
 					this.LoadRoomQuestions(oRoom);
 
 				return oRoom;
@@ -79,9 +79,9 @@ namespace WeltaRia.Data
 			using (SqlConnection oCon = GetSQLConnection())
 			{
 				SqlCommand oCom;
-				// From Internal_Version on, the stored procedure decides the columns and order.
+				// From WebConfiguratorSP on, the stored procedure decides the columns and order.
 				// Older schemas use the inline query below, ordered by QuestionOrder.
-				if (m_eCurrentSchemaVersion >= DBSchemaVersions.Internal_Version)
+				if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
 				{
 					oCom = new SqlCommand("LoadRoomQuestions", oCon);
 					oCom.CommandType = CommandType.StoredProcedure;
@@ -92,10 +92,10 @@ namespace WeltaRia.Data
 						"SELECT Q.QuestionID, Q.Visible, Q.DisplayName, Q.QuestionType, " +
 						"Q.ConvertUOM, Q.QuestionOrder, Q.BackendName, Q.IncludeInAttributeDisplay, Q.DefaultAnswer " +
 						"";
-					// The consistency columns exist only from ConsistencyChecks_Version on. This
+					// The consistency columns exist only from ConsistencyChecks on. This
 					// check and the one in the read loop must match, or the reader asks for a
 					// column the query never returned.
-					if (m_eCurrentSchemaVersion >= DBSchemaVersions.ConsistencyChecks_Version)
+					if (m_eCurrentSchemaVersion >= DBSchemaVersions.ConsistencyChecks)
 						sSql += ", Q.ConsistencyCheck, Q.ConsistencyCheckLockedForExternal ";
 
 					// The text before this already ends in a space, so the FROM clause joins the
@@ -145,7 +145,7 @@ namespace WeltaRia.Data
 					if (oTemp != System.DBNull.Value)
 						oQuestion.DefaultAnswer = (string)oTemp;
 
-					if (m_eCurrentSchemaVersion >= DBSchemaVersions.ConsistencyChecks_Version)
+					if (m_eCurrentSchemaVersion >= DBSchemaVersions.ConsistencyChecks)
 					{
 						//33316 - Load these fields for R7.6 and on.  Version check is being
 						//added here to limit the number of patches needed for the databse
@@ -186,7 +186,7 @@ namespace WeltaRia.Data
 				using (SqlConnection oCon = GetSQLConnection())
 				{
 
-					if (m_eCurrentSchemaVersion >= DBSchemaVersions.Internal_Version)
+					if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
 					{
 						oCom = new SqlCommand("LoadRoomQuestionAnswers", oCon);
 						oCom.CommandType = CommandType.StoredProcedure;

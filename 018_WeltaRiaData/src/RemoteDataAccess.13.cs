@@ -425,7 +425,7 @@ public partial class RemoteDataAccess : IInternalDataAccess
     private bool DimPricingTotalWidthAndHeightColumnExists()
     {
         var rc = true;
-        if (m_eCurrentSchemaVersion < DBSchemaVersions.SchemaVersion2)
+        if (m_eCurrentSchemaVersion < DBSchemaVersions.AttributeEffectiveDates)
         {
             try
             {

@@ -289,7 +289,7 @@ namespace WeltaRia.Data
 
             // Schemas before 3.2 have no NFRC tables and give back an empty dictionary, which
             // makes every lookup return false.
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version3_2)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.NFRC)
             {
                 NFRCWindow oCacheKey = new NFRCWindow(SourceWindow);
 
@@ -304,10 +304,10 @@ namespace WeltaRia.Data
                         string sqlQuery = string.Empty;
                         CommandType cmdType = CommandType.Text;
 
-                        // From 3.13 onward the stored procedure does the work and the inline SQL
+                        // From WebConfiguratorSP on the stored procedure does the work and the inline SQL
                         // below is not used. The reader below still expects GroupID and the value
                         // columns from it.
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version3_13)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                         {
                             sqlQuery = "BuildNFRCValueList";
                             cmdType = CommandType.StoredProcedure;
@@ -345,14 +345,14 @@ namespace WeltaRia.Data
                             // Placeholders {0}, {1} and {2} add ExtraFields, then CPD with a
                             // QACount, then a tie-breaker that puts groups with more questions
                             // first. Each is used only when the schema has those columns.
-                            if(m_eCurrentSchemaVersion >= DBSchemaVersions.Version3_25)
+                            if(m_eCurrentSchemaVersion >= DBSchemaVersions.CPDInNFRCValues)
                             {
                                 // QACount counts the question and answer rows tied to each group
                                 // and is used only for ordering.
                                 string subQuery = ",[CPD],(SELECT count(*) FROM [NFRCGroupsToQandA] WHERE [NFRCValues].GroupID = [NFRCGroupsToQandA].GroupID) AS [QACount]";
                                 sqlQuery = string.Format(sqlQuery, ",[ExtraFields]", subQuery,",[QACount] DESC");
                             }
-                            else if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version3_17)
+                            else if (m_eCurrentSchemaVersion >= DBSchemaVersions.ExtraFieldsInNFRCValues)
                             {
                                 sqlQuery = string.Format(sqlQuery, ",[ExtraFields]", string.Empty,string.Empty);
                             }
@@ -394,12 +394,12 @@ namespace WeltaRia.Data
                                     if (!Convert.IsDBNull(rs["VT"])) { VT = Convert.ToSingle(rs["VT"]); }
                                     if (!Convert.IsDBNull(rs["AL"])) { AL = Convert.ToSingle(rs["AL"]); }
 
-                                    if(m_eCurrentSchemaVersion >= DBSchemaVersions.Version3_17)
+                                    if(m_eCurrentSchemaVersion >= DBSchemaVersions.ExtraFieldsInNFRCValues)
                                     {
                                         if (!Convert.IsDBNull(rs["ExtraFields"])) { extraFields = rs["ExtraFields"].ToString(); }                                   
                                     }
 
-                                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version3_25)
+                                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.CPDInNFRCValues)
                                     {
                                         if (!Convert.IsDBNull(rs["CPD"])) { CPD = rs["CPD"].ToString(); }
                                     }
@@ -428,7 +428,7 @@ namespace WeltaRia.Data
         {
             List<NFRCGroup2> NFRCGroupList = new List<NFRCGroup2>(bufferSize);
 
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version3_2 && GroupIDList != null)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.NFRC && GroupIDList != null)
             {
                 using (SqlConnection conn = GetSQLConnection())
                 {

@@ -34,8 +34,8 @@ namespace WeltaRia.Data
 
 		public EntryDoorGlassDefinition GetEntryDoorGlassDefinition(object Window)
 		{
-			// There are no glass definitions before Revision39. A null window also yields null.
-			if ((Window == null) || (m_eCurrentSchemaVersion < DBSchemaVersions.Revision39))
+			// There are no glass definitions before EntryDoorTemplates. A null window also yields null.
+			if ((Window == null) || (m_eCurrentSchemaVersion < DBSchemaVersions.EntryDoorTemplates))
 			{
 				return null;
 			}
@@ -125,9 +125,9 @@ namespace WeltaRia.Data
 				oQueryBuilder.AppendLine("HAVING COUNT(*) = " + oQuestionAnswers.Count.ToString());
 				oQueryBuilder.AppendLine(")");
 
-                // Definitions carry a GroupID column only from Revision67. Before that, the group
+                // Definitions carry a GroupID column only from WindowsetCallSizes. Before that, the group
                 // ID affects only the cache key.
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.Revision67)
+                if (m_eCurrentSchemaVersion >= DBSchemaVersions.WindowsetCallSizes)
                 {
                     oQueryBuilder.AppendLine("AND [GroupID] = " + oWindow.EntryDoorGroupID.ToString());
                 }
@@ -142,9 +142,9 @@ namespace WeltaRia.Data
 						edefGlass.ID = Int32.Parse(oDataReader["ID"].ToString());
 						edefGlass.Name = oDataReader["Name"].ToString();
 
-						// The GlassObject column exists only from Revision86. Earlier schemas
+						// The GlassObject column exists only from EntryDoorDaylightOpeningOffsets. Earlier schemas
 						// leave the property at its default.
-						if (m_eCurrentSchemaVersion >= DBSchemaVersions.Revision86)
+						if (m_eCurrentSchemaVersion >= DBSchemaVersions.EntryDoorDaylightOpeningOffsets)
 						{
 							if (oDataReader["GlassObject"] != DBNull.Value)
 							{
@@ -185,7 +185,7 @@ namespace WeltaRia.Data
 
 		public EntryDoorGlassDefinitionList GetEntryDoorGlassDefinitions(Guid QuestionID, List<Guid> AnswerIDs, int GroupID)
 		{
-			if ((QuestionID == Guid.Empty) || (AnswerIDs == null) || (m_eCurrentSchemaVersion < DBSchemaVersions.Revision39))
+			if ((QuestionID == Guid.Empty) || (AnswerIDs == null) || (m_eCurrentSchemaVersion < DBSchemaVersions.EntryDoorTemplates))
 			{
 				return null;
 			}
@@ -253,7 +253,7 @@ namespace WeltaRia.Data
 			oQueryBuilder.AppendLine("FROM   EntryDoorGlassDefinitionToAnswer GDTA ");
 			oQueryBuilder.AppendLine("       INNER JOIN EntryDoorGlassDefinitions GD ON GDTA.GlassDefinitionID = GD.ID ");
 			oQueryBuilder.AppendLine("WHERE  GDTA.QuestionID = @QuestionID");
-			if (m_eCurrentSchemaVersion >= DBSchemaVersions.Revision67)
+			if (m_eCurrentSchemaVersion >= DBSchemaVersions.WindowsetCallSizes)
 			{
 				oQueryBuilder.AppendLine("       AND GD.GroupID = @GroupID");
 			}
@@ -278,7 +278,7 @@ namespace WeltaRia.Data
 			{
 				oCmd.CommandType = CommandType.Text;
 				oCmd.Parameters.AddWithValue("@QuestionID", QuestionID);
-				if (m_eCurrentSchemaVersion >= DBSchemaVersions.Revision67)
+				if (m_eCurrentSchemaVersion >= DBSchemaVersions.WindowsetCallSizes)
 				{
 					oCmd.Parameters.AddWithValue("@GroupID", GroupID);
 				}
@@ -313,7 +313,7 @@ namespace WeltaRia.Data
 		/// </summary>
 		private void LoadEntryDoorGlassDefinitionQuestionsAnswers(EntryDoorGlassDefinition Definition)
 		{
-            if ((Definition == null) || (m_eCurrentSchemaVersion < DBSchemaVersions.Revision39))
+            if ((Definition == null) || (m_eCurrentSchemaVersion < DBSchemaVersions.EntryDoorTemplates))
             {
                 return;
             }
@@ -324,9 +324,9 @@ namespace WeltaRia.Data
             Definition.QuestionsAnswers = new GenericQuestionToAnswerList();
 			using (SqlConnection cSQL = this.GetSQLConnection())
 			{
-				// The stored procedure exists from Revision44. Earlier schemas use the inline
+				// The stored procedure exists from WebConfiguratorSP. Earlier schemas use the inline
 				// query.
-				if (m_eCurrentSchemaVersion >= DBSchemaVersions.Revision44)
+				if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
 				{
 					oCmd = new SqlCommand("LoadEntryDoorGlassDefinitionQuestionsAnswers", cSQL);
 					oCmd.CommandType = CommandType.StoredProcedure;
@@ -363,7 +363,7 @@ namespace WeltaRia.Data
 		/// </summary>
 		private void LoadEntryDoorGlassDefinitionQuestionsAnswers(IDictionary<Guid, List<EntryDoorGlassDefinition>> Definition)
 		{
-            if (Definition == null || (m_eCurrentSchemaVersion < DBSchemaVersions.Revision39))
+            if (Definition == null || (m_eCurrentSchemaVersion < DBSchemaVersions.EntryDoorTemplates))
             {
                 return;
             }
@@ -425,7 +425,7 @@ namespace WeltaRia.Data
 		/// </summary>
 		private void LoadEntryDoorGlassDefinitionImages(EntryDoorGlassDefinition Definition)
 		{
-            if ((Definition == null) || (m_eCurrentSchemaVersion < DBSchemaVersions.Revision39))
+            if ((Definition == null) || (m_eCurrentSchemaVersion < DBSchemaVersions.EntryDoorTemplates))
             {
                 return;
             }
@@ -438,9 +438,9 @@ namespace WeltaRia.Data
 
 			using (SqlConnection cSQL = this.GetSQLConnection())
 			{
-				// The stored procedure exists from Revision44. The inline fallback orders by
+				// The stored procedure exists from WebConfiguratorSP. The inline fallback orders by
 				// ImageIndex itself.
-				if (m_eCurrentSchemaVersion >= DBSchemaVersions.Revision44)
+				if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
 				{
 					oCmd = new SqlCommand("LoadEntryDoorGlassDefinitionImages", cSQL);
 					oCmd.CommandType = CommandType.StoredProcedure;
@@ -480,7 +480,7 @@ namespace WeltaRia.Data
 		/// </summary>
 		private void LoadEntryDoorGlassDefinitionImages(IDictionary<Guid, List<EntryDoorGlassDefinition>> Definition)
 		{
-            if (Definition == null || (m_eCurrentSchemaVersion < DBSchemaVersions.Revision39))
+            if (Definition == null || (m_eCurrentSchemaVersion < DBSchemaVersions.EntryDoorTemplates))
             {
                 return;
             }

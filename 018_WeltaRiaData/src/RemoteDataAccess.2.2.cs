@@ -61,7 +61,7 @@ namespace WeltaRia.Data
         public ItemMasterExtract GetItemMasterExtract(string Code)
         {
             // Before schema 3.0 there is no item master table, so this returns null.
-            if (m_eCurrentSchemaVersion < DBSchemaVersions.Version3_0)
+            if (m_eCurrentSchemaVersion < DBSchemaVersions.ItemMasterExtracts)
                 return null;
 
             ItemMasterExtract imm = null;
@@ -73,7 +73,7 @@ namespace WeltaRia.Data
             using (SqlConnection cn = GetSQLConnection())
             {
 
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version3_13)
+                if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                 {
                     cmdLocal = new SqlCommand("GetItemMasterExtract", cn);
                     cmdLocal.CommandType = CommandType.StoredProcedure;
@@ -120,9 +120,9 @@ namespace WeltaRia.Data
                         imm.WasteFactor = float.Parse(rs["WasteFactor"].ToString());
                         imm.Weight = float.Parse(rs["Weight"].ToString());
 
-                        // Field1 and Field2 exist only from schema 3.20; older schemas get empty
-                        // strings rather than null.
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version3_20)
+                        // Field1 and Field2 exist only from ExtraFields (80), as the local read has them; older
+                        // schemas get empty strings rather than null.
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.ExtraFields)
                         {
                             imm.ExtraField1 = rs["Field1"] != DBNull.Value ? rs["Field1"].ToString() : string.Empty;
                             imm.ExtraField2 = rs["Field2"] != DBNull.Value ? rs["Field2"].ToString() : string.Empty;
@@ -184,10 +184,10 @@ namespace WeltaRia.Data
 
             //first we'll need to figure out which group we even want to display.
             //we need to do the version check here as previous schemas don't have this information
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version3_3)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.WindowDimensionGroups)
             {
                 SqlCommand cmdLocal;
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version3_13)
+                if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                 {
                     cmdLocal = new SqlCommand("GetWindowDimensionGroup", pplusConn);
                     cmdLocal.CommandType = CommandType.StoredProcedure;
@@ -265,7 +265,7 @@ namespace WeltaRia.Data
 
             //first we'll need to figure out which group we even want to display.
             //we need to do the version check here as previous schemas don't have this information
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version3_25)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.CPDInNFRCValues)
             {
                 StringBuilder query = new StringBuilder();
                 query.Append("SELECT TOP 1 * FROM WrappingQAGroups ");

@@ -19,7 +19,7 @@ namespace WeltaRia.Data
     {
         /// <summary>
         /// Computed once per instance and cached in m_IsPKVendorDB; later calls make no database
-        /// round trip. Schemas before Version37 are never treated as PK vendor databases.
+        /// round trip. Schemas before TemplateSettings are never treated as PK vendor databases.
         /// </summary>
         public bool IsPKVendorDatabase
         {
@@ -27,7 +27,7 @@ namespace WeltaRia.Data
             {
                 if (m_IsPKVendorDB == null)
                 {
-                    if (m_eCurrentSchemaVersion < DBSchemaVersions.Version37)
+                    if (m_eCurrentSchemaVersion < DBSchemaVersions.TemplateSettings)
                     {
                         m_IsPKVendorDB = false;
                     }
@@ -35,10 +35,10 @@ namespace WeltaRia.Data
                     {
                         using(var oConn = GetSQLConnection())
                         {
-                            // Version44 and later answer through a stored procedure with a bit
+                            // WebConfiguratorSP and later answer through a stored procedure with a bit
                             // output parameter; older schemas read the TemplateSettings row
                             // directly.
-                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version44)
+                            if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                             {
                                 SqlCommand oSql = new SqlCommand();
                                 SqlCommand oCmd = new SqlCommand("IsPKVendorDatabase", oConn);
@@ -230,7 +230,7 @@ namespace WeltaRia.Data
         }
 
         /// <summary>
-        /// Loaded once and cached. The result is never null: schemas before Version43, or a query
+        /// Loaded once and cached. The result is never null: schemas before WrapperPKFramework, or a query
         /// with no rows, give an empty list, so callers can call Contains and foreach without a
         /// null check.
         /// </summary>
@@ -238,7 +238,7 @@ namespace WeltaRia.Data
         {
             if (m_oReferencedBrandIDs == null)
             {
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version43)
+                if (m_eCurrentSchemaVersion >= DBSchemaVersions.WrapperPKFramework)
                 {
                     using (SqlConnection oConn = GetSQLConnection())
                     {
@@ -583,7 +583,7 @@ namespace WeltaRia.Data
             SqlConnection sqlConn = GetSQLConnection();
             try
             {
-                if(this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version44)
+                if(this.m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                 {
                     sqlCommand = new SqlCommand("GetWindowsetStandardGroupName", sqlConn);
                     sqlCommand.CommandType = CommandType.StoredProcedure;
@@ -624,7 +624,7 @@ namespace WeltaRia.Data
             SqlConnection oConn = GetSQLConnection();
             try
             {
-                if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version44)
+                if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                 {
                     oCmd = new SqlCommand("GetPKLibraryID", oConn);
                     oCmd.CommandType = System.Data.CommandType.StoredProcedure;
@@ -675,7 +675,7 @@ namespace WeltaRia.Data
                 SqlConnection sqlConn = GetSQLConnection();
                 try
                 {
-                    if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.Version44)
+                    if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                     {
                         sqlCommand = new SqlCommand("GetWindowSetStandardGroup", sqlConn);
                         sqlCommand.CommandType = CommandType.StoredProcedure;

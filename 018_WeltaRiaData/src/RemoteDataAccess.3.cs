@@ -167,7 +167,7 @@ namespace WeltaRia.Data
         }
         
         /// <summary>
-        /// Returns WindowInfo items for the units allowed inside unit WID. Schemas at WID44 or
+        /// Returns WindowInfo items for the units allowed inside unit WID. Schemas at WebConfiguratorSP or
         /// later use the stored procedure; older schemas use the inline join, sorted by window id.
         /// </summary>
         public ArrayList GetAllowedWIDs(int WID)
@@ -178,7 +178,7 @@ namespace WeltaRia.Data
                 ArrayList windows = new ArrayList();
                 using (SqlConnection oConn = GetSQLConnection())
                 {
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.WID44)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                     {
                         sc = new SqlCommand("GetAllowedWIDs", oConn);
                         sc.CommandType = CommandType.StoredProcedure;
@@ -356,7 +356,7 @@ namespace WeltaRia.Data
                 ArrayList windows = new ArrayList();
                 using (SqlConnection oConn = GetSQLConnection())
                 {
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.WID44)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                     {
                         cmd = new SqlCommand("GetAllWindows", oConn);
                         cmd.CommandType = CommandType.StoredProcedure;
@@ -529,7 +529,7 @@ namespace WeltaRia.Data
                 {
                     if (code.QuickCodeType == QuickCodeTypes.FullyConfigured)
                     {
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.WID44)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                         {
                             sc = new SqlCommand("GetQuickCodeXML", oConn);
                             sc.CommandType = CommandType.StoredProcedure;
@@ -540,10 +540,10 @@ namespace WeltaRia.Data
                         }
                         else
                         {
-                            // The XMLComp column exists only from schema WID28 on. Selecting it on
+                            // The XMLComp column exists only from schema FullyConfiguredQuickCodes on. Selecting it on
                             // older schemas would fail, which is why both the query and the
                             // fallback below check the version.
-                            if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.WID28)
+                            if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.FullyConfiguredQuickCodes)
                             {
                                 selectQuery = 
                                     "select XML, XMLComp from FullyConfiguredQuickCodes where ID = @QuickCodeID";
@@ -568,13 +568,13 @@ namespace WeltaRia.Data
                             while (dr.Read())
                             {
                                 // Plain XML takes priority, and the compressed column is read only
-                                // when XML is NULL. At WID44 or later, the procedure must return a
+                                // when XML is NULL. At WebConfiguratorSP or later, the procedure must return a
                                 // column named XML, and also XMLComp if XML can be NULL.
                                 if (dr["XML"] != DBNull.Value)
                                 {
                                     rc = (string)dr["XML"];
                                 }
-                                else if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.WID28 && dr["XMLComp"] != DBNull.Value)
+                                else if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.FullyConfiguredQuickCodes && dr["XMLComp"] != DBNull.Value)
                                 {
                                     rc = Zip.UnZipData((byte[])dr["XMLComp"]);
                                 }
@@ -583,7 +583,7 @@ namespace WeltaRia.Data
                     }
                     else
                     {
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.WID44)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                         {
                             sc = new SqlCommand("GetQuickCodeXMLNotFullyConfigured", oConn);
                             sc.CommandType = CommandType.StoredProcedure;
@@ -617,21 +617,21 @@ namespace WeltaRia.Data
         }
 
         /// <summary>
-        /// Returns null when the code is null, when the schema is older than WID35, or when no
+        /// Returns null when the code is null, when the schema is older than ProductSelectionQuickCodesAndImages, or when no
         /// drawing is stored. Otherwise it returns a MemoryStream of the decompressed bytes, which
         /// the caller owns.
         /// </summary>
         public Stream GetQuickCodeDrawing(QuickCode oQCode)
         {
             Stream drawing = null;
-            if (oQCode != null && this.m_eCurrentSchemaVersion >= DBSchemaVersions.WID35)
+            if (oQCode != null && this.m_eCurrentSchemaVersion >= DBSchemaVersions.ProductSelectionQuickCodesAndImages)
             {
                 lock (m_sLocker)
                 {
                     SqlCommand sc;
                     using (SqlConnection oConn = GetSQLConnection())
                     {
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.WID44)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                         {
                             sc = new SqlCommand("GetQuickCodeDrawing", oConn);
                             sc.CommandType = CommandType.StoredProcedure;
@@ -829,7 +829,7 @@ namespace WeltaRia.Data
             {
                 sc.Connection = pplusConn;
 
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.WID44)
+                if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                 {
                     sc.CommandText = "GetWindowSetInclusionCount";
                     sc.CommandType = CommandType.StoredProcedure;
@@ -866,7 +866,7 @@ namespace WeltaRia.Data
 
                 using (SqlConnection oConn = GetSQLConnection())
                 {
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.WID44)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                     {
                         sc = new SqlCommand("GetWindowSetStandardGroups", oConn);
                         sc.CommandType = CommandType.StoredProcedure;
@@ -906,7 +906,7 @@ namespace WeltaRia.Data
                 {
                     using (SqlConnection oConn = GetSQLConnection())
                     {
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.WID44)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                         {
                             sc = new SqlCommand("GetWindowStandardGroups", oConn);
                             sc.CommandType = CommandType.StoredProcedure;

@@ -33,9 +33,9 @@ namespace WeltaRia.Data
                 {
                     ///this is the stations quickcode
                     SqlCommand cmd;
-                    // From schema v4_4 each lookup goes through a stored procedure. Older schemas
+                    // From schema WebConfiguratorSP each lookup goes through a stored procedure. Older schemas
                     // run the equivalent inline query against the table directly.
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.v4_4)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                     {
                         cmd = new SqlCommand("GetQuickCode", conn);
                         cmd.CommandType = CommandType.StoredProcedure;
@@ -70,7 +70,7 @@ namespace WeltaRia.Data
                     if (qc == null)
                     {
                         ///this is the stations quickcode
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.v4_4)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                         {
                             cmd = new SqlCommand("GetQuickCode1", conn);
                             cmd.CommandType = CommandType.StoredProcedure;
@@ -108,7 +108,7 @@ namespace WeltaRia.Data
                     if (qc == null)
                     {
                         ///this is the stations quickcode
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.v4_4)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                         {
                             cmd = new SqlCommand("GetQuickCode2", conn);
                             cmd.CommandType = CommandType.StoredProcedure;
@@ -147,7 +147,7 @@ namespace WeltaRia.Data
                     if (qc == null)
                     {
                         ///this is the fully configured quickcode
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.v4_4)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                         {
                             cmd = new SqlCommand("GetQuickCode3", conn);
                             cmd.CommandType = CommandType.StoredProcedure;
@@ -198,7 +198,7 @@ namespace WeltaRia.Data
 
         /// <summary>
         /// Returns every non-configured item in a DataSet table named "NonConfiguredItems". From
-        /// v1_6 the procedure name drops the "sp_" prefix.
+        /// NonSP the procedure name drops the "sp_" prefix.
         /// </summary>
         public DataSet GetAllNonConfiguredItems()
         {
@@ -209,7 +209,7 @@ namespace WeltaRia.Data
 
                 using (SqlConnection conn = GetSQLConnection())
                 {
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.v1_6)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.NonSP)
                     {
                         cmd = "GetAllNonConfiguredItems";
                     }
@@ -239,7 +239,7 @@ namespace WeltaRia.Data
 
                 using (SqlConnection conn = GetSQLConnection())
                 {
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.v4_4)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                     {
                         cmd = new SqlCommand("GetWindowStandardGUIDS", conn);
                         cmd.CommandType = CommandType.StoredProcedure;
@@ -304,7 +304,7 @@ namespace WeltaRia.Data
 
                 using (SqlConnection pplusConn = GetSQLConnection())
                 {
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.v1_6)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.NonSP)
                     {
                         strSQL = "GetWindowSetNumberWide";
                     }
@@ -522,7 +522,7 @@ namespace WeltaRia.Data
                     foreach (string g in GroupNames)
                     {
                         SqlCommand cmd;
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.v4_4)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
                         {
                             cmd = new SqlCommand("GetGroupIDs", pplusConn);
                             cmd.CommandType = CommandType.StoredProcedure;
@@ -612,7 +612,7 @@ namespace WeltaRia.Data
             CommandType eCmdType;
             List<SqlParameter> oParameters;
 
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.v4_4)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
             {
                 strSQL = "GetAllWindowStandardsWID";
                 eCmdType = CommandType.StoredProcedure;
@@ -638,8 +638,8 @@ namespace WeltaRia.Data
             }
         }
         /// <summary>
-        /// Selects the standards query by schema version. v4_4 and later pass every filter to a
-        /// procedure. From v1_9 the inline query joins the standard groups, and a group with a null
+        /// Selects the standards query by schema version. WebConfiguratorSP and later pass every filter to a
+        /// procedure. From GrilleQuestionGroup the inline query joins the standard groups, and a group with a null
         /// ProductConfigID matches any configuration. Older schemas ignore series, product type,
         /// shape and configuration and filter on WID alone.
         /// </summary>
@@ -647,7 +647,7 @@ namespace WeltaRia.Data
         {
             string strSQL;
 
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.v4_4)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.WebConfiguratorSP)
             {
                 List<SqlParameter> oParameters = new List<SqlParameter>();
                 strSQL = "GetAllWindowStandards";
@@ -659,7 +659,7 @@ namespace WeltaRia.Data
                 oParameters.Add(new SqlParameter("@ProductConfigID", ProductConfigID));
                 return GetAllWindowStandards(strSQL, oParameters, CommandType.StoredProcedure, pplusConn);
             }
-            else if (m_eCurrentSchemaVersion >= DBSchemaVersions.v1_9)
+            else if (m_eCurrentSchemaVersion >= DBSchemaVersions.GrilleQuestionGroup)
             {
                 strSQL = "SELECT WindowStandards.* FROM WindowStandards  INNER JOIN WindowStandardGroups on WindowStandardGroups.GroupID = WindowStandards.GroupID WHERE WindowStandards.WID = " + WID.ToString() + " AND WindowStandardGroups.SeriesID = " + SeriesID.ToString() + " AND WindowStandardGroups.ProductTypeID = " + ProductTypeID.ToString() + " AND WindowStandardGroups.ShapeID = " + ShapeID.ToString() + " AND WindowStandardGroups.BaseProductTypeID = " + BaseProductTypeID.ToString() + " AND (WindowStandardGroups.ProductConfigID = " + ProductConfigID.ToString() + " OR WindowStandardGroups.ProductConfigID IS NULL) ORDER BY WindowStandards.Name";
                 return GetAllWindowStandards(strSQL, null, CommandType.Text, pplusConn);

@@ -302,13 +302,13 @@ namespace WeltaRia.Data
 			{
 				SqlCommand cmd = new SqlCommand();
 				string sql = "SELECT TOP 1 AttrValue FROM dimattrpricing ";
-				if (m_eCurrentSchemaVersion >= DBSchemaVersions.Schema08)
+				if (m_eCurrentSchemaVersion >= DBSchemaVersions.PGandBSPricing)
 				{
 					sql += "LEFT OUTER JOIN productgroups pg ON pg.id = ProdGroupID ";
 				}
 
 				sql += "WHERE code = @Code AND groupid = @GroupID";
-				cmd.Parameters.Add("@Code", m_eCurrentSchemaVersion >= DBSchemaVersions.Schema09 ? SqlDbType.NVarChar : SqlDbType.VarChar).Value = Code;
+				cmd.Parameters.Add("@Code", m_eCurrentSchemaVersion >= DBSchemaVersions.Translations ? SqlDbType.NVarChar : SqlDbType.VarChar).Value = Code;
 				cmd.Parameters.Add("@GroupID", SqlDbType.Int).Value = Group;
 				// Floats are formatted with the invariant culture so the double.Parse below reads
 				// them back. Any other T is formatted with its own ToString, so string sizes must
@@ -320,7 +320,7 @@ namespace WeltaRia.Data
 				cmd.Parameters.Add("@Width", SqlDbType.Float).Value = double.Parse(w, CultureInfo.InvariantCulture);
 				cmd.Parameters.Add("@Height", SqlDbType.Float).Value = double.Parse(h, CultureInfo.InvariantCulture);
 				cmd.Parameters.Add("@TotalWidthAndHeight", SqlDbType.Float).Value = TotalDimensions;
-				if (m_eCurrentSchemaVersion >= DBSchemaVersions.Schema08)
+				if (m_eCurrentSchemaVersion >= DBSchemaVersions.PGandBSPricing)
 				{
 					// A row with an empty or null segment applies to every segment.
 					sql += " and (BizSegment = @BizSegment or BizSegment = '' or BizSegment is null)";
@@ -332,7 +332,7 @@ namespace WeltaRia.Data
 					sql += " order by TotalWidthAndHeight ASC, pg.StartQuoteDate DESC, EffectiveDate DESC";
 					cmd.Parameters.Add(new SqlParameter("@EffectiveDate", EffectiveOrCurrentDate));
 				}
-				else if (m_eCurrentSchemaVersion >= DBSchemaVersions.Schema02)
+				else if (m_eCurrentSchemaVersion >= DBSchemaVersions.AttributeEffectiveDates)
 				{
 					sql += " and (EffectiveDate <= @EffectiveDate or EffectiveDate is null) ";
 					sql += " order by TotalWidthAndHeight ASC, EffectiveDate DESC";
@@ -740,7 +740,7 @@ namespace WeltaRia.Data
 			using (SqlCommand cmd = new SqlCommand())
 			{
 				string sql = "SELECT TOP 1 price FROM dimpricing ";
-				if (m_eCurrentSchemaVersion >= DBSchemaVersions.Schema08)
+				if (m_eCurrentSchemaVersion >= DBSchemaVersions.PGandBSPricing)
 				{
 					sql += "LEFT OUTER JOIN productgroups pg ON pg.id = ProdGroupID ";
 				}
@@ -749,11 +749,11 @@ namespace WeltaRia.Data
 				DataAccessStatic.GetRoundTypeOperators(RoundType, out woperator, out hoperator);
 
 				sql += "AND width " + woperator + " @Width AND height " + hoperator + " @Height ";
-				cmd.Parameters.Add("@PriceCode", m_eCurrentSchemaVersion >= DBSchemaVersions.Schema09 ? SqlDbType.NVarChar : SqlDbType.VarChar);
+				cmd.Parameters.Add("@PriceCode", m_eCurrentSchemaVersion >= DBSchemaVersions.Translations ? SqlDbType.NVarChar : SqlDbType.VarChar);
 				cmd.Parameters.Add("@GroupID", SqlDbType.Int);
 				cmd.Parameters.Add("@Width", SqlDbType.Float);
 				cmd.Parameters.Add("@Height", SqlDbType.Float);
-				if (m_eCurrentSchemaVersion >= DBSchemaVersions.Schema07)
+				if (m_eCurrentSchemaVersion >= DBSchemaVersions.PriceBooks)
 				{
 					// A row with a null or zero price book applies to every price book.
 					sql += "AND (PriceBook IS NULL OR PriceBook = 0 OR PriceBook = @PriceBook) ";
@@ -766,7 +766,7 @@ namespace WeltaRia.Data
 				{
 					orderBy = ByHeight ? "Height,Width" : "Width,Height";
 				}
-				if (m_eCurrentSchemaVersion >= DBSchemaVersions.Schema08)
+				if (m_eCurrentSchemaVersion >= DBSchemaVersions.PGandBSPricing)
 				{
 					sql += " and (BizSegment = @BizSegment or BizSegment = '' or BizSegment is null)";
 					cmd.Parameters.AddWithValue("@BizSegment", bizSegment ?? string.Empty);
@@ -776,7 +776,7 @@ namespace WeltaRia.Data
 					orderBy += "pg.StartQuoteDate DESC, EffectiveDate DESC";
 					cmd.Parameters.Add(new SqlParameter("@EffectiveDate", EffectiveOrCurrentDate));
 				}
-				else if (m_eCurrentSchemaVersion >= DBSchemaVersions.Schema02)
+				else if (m_eCurrentSchemaVersion >= DBSchemaVersions.AttributeEffectiveDates)
 				{
 					sql += " and (EffectiveDate <= @EffectiveDate or EffectiveDate is null) ";
 					if (!string.IsNullOrEmpty(orderBy))
@@ -830,24 +830,24 @@ namespace WeltaRia.Data
 			{
 				string sql = "select top 1 price ";
 				sql += "from dimpricing ";
-				if (m_eCurrentSchemaVersion >= DBSchemaVersions.Schema08)
+				if (m_eCurrentSchemaVersion >= DBSchemaVersions.PGandBSPricing)
 				{
 					sql += "left outer join productgroups pg on pg.id = ProdGroupID ";
 				}
 				sql += "where pricecode = @PriceCode and groupid = @GroupID ";
 				sql += "and width >= @Width and height >= @Height ";
 				sql += "and TotalWidthAndHeight >= @TotalWidthAndHeight ";
-				cmd.Parameters.Add("@PriceCode", m_eCurrentSchemaVersion >= DBSchemaVersions.Schema09 ? SqlDbType.NVarChar : SqlDbType.VarChar);
+				cmd.Parameters.Add("@PriceCode", m_eCurrentSchemaVersion >= DBSchemaVersions.Translations ? SqlDbType.NVarChar : SqlDbType.VarChar);
 				cmd.Parameters.Add("@GroupID", SqlDbType.Int);
 				cmd.Parameters.Add("@Width", SqlDbType.Float);
 				cmd.Parameters.Add("@Height", SqlDbType.Float);
 				cmd.Parameters.Add("@TotalWidthAndHeight", SqlDbType.Float);
-				if (m_eCurrentSchemaVersion >= DBSchemaVersions.Schema07)
+				if (m_eCurrentSchemaVersion >= DBSchemaVersions.PriceBooks)
 				{
 					sql += "AND (PriceBook IS NULL OR PriceBook = 0 OR PriceBook = @PriceBook) ";
 					cmd.Parameters.AddWithValue("@PriceBook", priceBook);
 				}
-				if (m_eCurrentSchemaVersion >= DBSchemaVersions.Schema08)
+				if (m_eCurrentSchemaVersion >= DBSchemaVersions.PGandBSPricing)
 				{
 					sql += " and (BizSegment = @BizSegment or BizSegment = '' or BizSegment is null)";
 					cmd.Parameters.AddWithValue("@BizSegment", bizSegment ?? string.Empty);
@@ -855,7 +855,7 @@ namespace WeltaRia.Data
 					sql += " order by TotalWidthAndHeight ASC, pg.StartQuoteDate DESC, EffectiveDate DESC";
 					cmd.Parameters.Add(new SqlParameter("@EffectiveDate", EffectiveOrCurrentDate));
 				}
-				else if (m_eCurrentSchemaVersion >= DBSchemaVersions.Schema02)
+				else if (m_eCurrentSchemaVersion >= DBSchemaVersions.AttributeEffectiveDates)
 				{
 					sql += " and (EffectiveDate <= @EffectiveDate or EffectiveDate is null) ";
 					sql += " order by TotalWidthAndHeight ASC, EffectiveDate DESC";

@@ -113,11 +113,11 @@ namespace WeltaRia.Data
                 if (CheckForLimitation) sQuery = "SELECT TOP 1 AttrValue, fldDesc, DimAttrPricing.ID FROM DimAttrPricing ";
                 else sQuery = "SELECT TOP 1 AttrValue, DimAttrPricing.ID FROM DimAttrPricing ";
 
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.AddedPricingBizSegmentAndQuoteDates)
+                if (m_eCurrentSchemaVersion >= DBSchemaVersions.PGandBSPricing)
                     sQuery += "LEFT OUTER JOIN productgroups pg ON pg.id = ProdGroupID ";
 
                 sQuery += "WHERE code = @Code AND groupid = @Group ";
-                myDataCommand.Parameters.Add("@Code", (m_eCurrentSchemaVersion >= DBSchemaVersions.PriceCodeNVarChar_BI4372) ? SqlDbType.NVarChar : SqlDbType.VarChar).Value = Code;
+                myDataCommand.Parameters.Add("@Code", (m_eCurrentSchemaVersion >= DBSchemaVersions.AttributeTableInternationalized) ? SqlDbType.NVarChar : SqlDbType.VarChar).Value = Code;
                 myDataCommand.Parameters.AddWithValue("@Group", Group);
 
                 string sOp1;
@@ -137,7 +137,7 @@ namespace WeltaRia.Data
                 // side.
                 sQuery = sQuery + "AND width " + sOp1 + " " + w + " AND height " + sOp2 + " " + h + " ";
                 string sSort = (ByHeight ? "Height,Width" : "Width,Height");
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.AddedPricingBizSegmentAndQuoteDates)
+                if (m_eCurrentSchemaVersion >= DBSchemaVersions.PGandBSPricing)
                 {
                     // Rows with no business segment act as defaults for every segment.
                     sQuery += " and (BizSegment = @BizSegment or BizSegment = '' or BizSegment is null)";
@@ -148,7 +148,7 @@ namespace WeltaRia.Data
                     sSort += ",pg.StartQuoteDate DESC,EffectiveDate DESC";
                     myDataCommand.Parameters.Add(new SqlParameter("@EffectiveDate", EffectiveOrCurrentDate));
                 }
-                else if (m_eCurrentSchemaVersion >= DBSchemaVersions.AddedPricingEffectiveDate)
+                else if (m_eCurrentSchemaVersion >= DBSchemaVersions.AttributeEffectiveDates)
                 {
                     sQuery += " and (EffectiveDate <= @EffectiveDate or EffectiveDate is null) ";
                     sSort += ",EffectiveDate DESC";
@@ -701,7 +701,7 @@ namespace WeltaRia.Data
 
                     SqlCommand myDataCommand;
 
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.AddedGetWindowSetNameSPROC_BI2765)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Initial)
                     {
                         myDataCommand = new SqlCommand("GetWindowSetName", pplusConn);
                         myDataCommand.CommandType = CommandType.StoredProcedure;
@@ -758,7 +758,7 @@ namespace WeltaRia.Data
 
                     SqlCommand myDataCommand;
 
-                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.AddedGetWindowSetNameSPROC_BI2765)
+                    if (m_eCurrentSchemaVersion >= DBSchemaVersions.Initial)
                     {
                         myDataCommand = new SqlCommand("GetWindowSetName", pplusConn);
                         myDataCommand.CommandType = CommandType.StoredProcedure;

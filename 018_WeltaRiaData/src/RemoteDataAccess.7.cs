@@ -469,9 +469,9 @@ namespace WeltaRia.Data
                     oRet = (AParametric)oParametricCache.GetData(Class.GetHashCode());
                     if (oRet == null)
                     {
-                        // Schemas from Three_O_Beta_Release onward resolve the moniker through a
+                        // Schemas from Initial onward resolve the moniker through a
                         // stored procedure. Older schemas read the parametrics table directly.
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Three_O_Beta_Release)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.Initial)
                         {
                             string sMonikerAndDLL = "";
 

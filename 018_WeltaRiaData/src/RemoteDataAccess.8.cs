@@ -88,9 +88,9 @@ namespace WeltaRia.Data
           {
             if (ePKDataMethod == PKDataMethods.tSQLHelperFunctions)
             {
-              if (m_eCurrentSchemaVersion >= DBSchemaVersions.Beta4)
+              if (m_eCurrentSchemaVersion >= DBSchemaVersions.AutoPK1)
               {
-                // On Beta4 and later schemas, a stored procedure returns the moniker, the wrap ID
+                // On AutoPK1 and later schemas, a stored procedure returns the moniker, the wrap ID
                 // and the object type in a single row. An empty result throws instead of producing
                 // a window.
                 SqlCommand oSQLCommand = new SqlCommand("dbo.GetMonikerAndWrapForWindow", pplusConn);
@@ -128,10 +128,10 @@ namespace WeltaRia.Data
               else
               {
                 // Older schemas query the table directly. ObjectTypeID exists only from
-                // Beta2_ForSERIES onward, so it is added to the select list and read back only
+                // AutoPK1 onward, so it is added to the select list and read back only
                 // under that same check.
                 string sSQL = "select Moniker, WrapID";
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.Beta2_ForSERIES)
+                if (m_eCurrentSchemaVersion >= DBSchemaVersions.AutoPK1)
                 {
                   sSQL += ", ObjectTypeID";
                 }
@@ -156,7 +156,7 @@ namespace WeltaRia.Data
                 {
                   oWindow.WrapID = (int)oWrapID;
                 }
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.Beta2_ForSERIES)
+                if (m_eCurrentSchemaVersion >= DBSchemaVersions.AutoPK1)
                 {
                   // oWrapID is reused here to hold ObjectTypeID. It no longer refers to the wrap
                   // value.
@@ -533,11 +533,11 @@ namespace WeltaRia.Data
           if (oWindowSet == null)
           {
             string sql = "select Moniker, DISPNAME, NAME, TreeID, Facing, Stackable, KeepGrowVisible, CenterStack, MullsDefineStandard";
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Beta2_ForSERIES)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.AutoPK1)
             {
               sql += ", ShapeID, ProductTypeID, SeriesID, ProductConfigurationID, BaseProductTypeID, ObjectTypeID";
             }
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.WTSv3p0p0)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.WindowSetFlankerCallSizeAvailability)
             {
               sql += ", FlankerCallSizeAvailability";
             }
@@ -580,7 +580,7 @@ namespace WeltaRia.Data
                                                              TranslationTables.Windows, oWindowSet.WSID.ToString(),
                                                              "Name", m_bEnableTranslator, m_oTranslator);
                 oWindowSet.TreeID = (int)oWindowSetRow["TreeID"];
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.Beta2_ForSERIES)
+                if (m_eCurrentSchemaVersion >= DBSchemaVersions.AutoPK1)
                 {
                   object oAttributeValue = oWindowSetRow["ProductConfigurationID"];
                   if (oAttributeValue != System.DBNull.Value)
@@ -622,7 +622,7 @@ namespace WeltaRia.Data
                 oWindowSet.Stackable = Convert.ToBoolean((int)oWindowSetRow["Stackable"]);
                 oWindowSet.KeepGrowVisible = Convert.ToBoolean((int)oWindowSetRow["KeepGrowVisible"]);
                 oWindowSet.AllowCenterStack = Convert.ToBoolean((int)oWindowSetRow["CenterStack"]);
-                if ((m_eCurrentSchemaVersion >= DBSchemaVersions.WTSv3p0p0) &&
+                if ((m_eCurrentSchemaVersion >= DBSchemaVersions.WindowSetFlankerCallSizeAvailability) &&
                     (oWindowSetRow["FlankerCallSizeAvailability"] != System.DBNull.Value))
                 {
                   // FlankerCallSizeAvailability is read as a byte before the enum cast. It is

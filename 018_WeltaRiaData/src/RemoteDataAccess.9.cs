@@ -79,14 +79,14 @@ namespace WeltaRia.Data
 			}
 			// Each schema gate below protects columns that exist only from that version onward.
 			// Reading them on an older database would throw.
-			if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.DRBMedOptions)
+			if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.IncludeInAttributeDisplay)
 			{
 				if (reader["IncludeInAttributeDisplay"] != DBNull.Value)
 				{
 					ToReturn.IncludeInAttributeDisplay = Convert.ToBoolean(reader["IncludeInAttributeDisplay"]);
 				}
 			}
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.M54_QuestionConsistencyCheck)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.ConsistencyChecks)
             {
                 if (reader["ConsistencyCheck"] != DBNull.Value)
                 {
@@ -121,14 +121,14 @@ namespace WeltaRia.Data
 			{
 				ToReturn.BackendName = reader["DisplayName"].ToString();
 			}
-			if (m_eCurrentSchemaVersion >= DBSchemaVersions.M44_UnansweredDimensionLogic)
+			if (m_eCurrentSchemaVersion >= DBSchemaVersions.DimensionStopTypes)
 			{
 				if (reader["UnansweredStopType"] != DBNull.Value)
 				{
 					ToReturn.UnansweredStopType = (ZALDETIA.CommonLibrary.StopTypeEnum)((int)reader["UnansweredStopType"]);
 				}
 			}
-			if (m_eCurrentSchemaVersion >= DBSchemaVersions.M49_DimensionsShouldCommunicateAlternateUOM)
+			if (m_eCurrentSchemaVersion >= DBSchemaVersions.ShowAlternateUOM)
 			{
 				if (reader["ShowAlternateUOM"] != DBNull.Value)
 				{
@@ -136,7 +136,7 @@ namespace WeltaRia.Data
 				}
 			}
 
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.M62_AddInfoLinksToDimensions)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.ShortSideAndRadiusDimensionFiltering)
             {
                 DataAccessStatic.AddInfoLinks(ToReturn, reader, eTranslationTable, 
                     ToReturn.DimensionID.ToString(), m_bEnableTranslator, m_oTranslator);
@@ -241,7 +241,7 @@ namespace WeltaRia.Data
             string sp;
             // The stored procedure was renamed in this schema version. Older databases keep the
             // sp_ prefix.
-            if (m_eCurrentSchemaVersion >= DBSchemaVersions.Schema2008SPRenaming)
+            if (m_eCurrentSchemaVersion >= DBSchemaVersions.NonSP)
                 sp = "GetWindowSystemSettings";
             else
                 sp = "sp_GetWindowSystemSettings";
@@ -358,7 +358,7 @@ namespace WeltaRia.Data
             // Original code just checks this, which results in an extra data reader
             // for other cases. Keeping it the same to match the original behavior.
             if ((m_oAppConfig.UseExtendedMullDatabaseStructure
-                && (m_eCurrentSchemaVersion >= DBSchemaVersions.NewDBStructure)))
+                && (m_eCurrentSchemaVersion >= DBSchemaVersions.ExtendedMulls)))
             {
                 // The extended load opens its own connection. The reader below still runs
                 // afterwards, and its list is assigned to oMull.Answers at the end.
@@ -368,7 +368,7 @@ namespace WeltaRia.Data
             using (SqlConnection Connection = GetSQLConnection())
             {
                 SqlCommand myCommand;
-                if (m_eCurrentSchemaVersion >= DBSchemaVersions.MullOrientationStoredProcedures)
+                if (m_eCurrentSchemaVersion >= DBSchemaVersions.ExtendedMulls)
                 {
                     myCommand = new SqlCommand("LoadMullAnswers", Connection);
                     myCommand.CommandType = CommandType.StoredProcedure;
@@ -565,7 +565,7 @@ namespace WeltaRia.Data
 
                         // The help columns exist only from this schema version. Reading them
                         // earlier would throw.
-                        if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.MullHelpImage)
+                        if (this.m_eCurrentSchemaVersion >= DBSchemaVersions.MullHelpImages)
                         {
                             if (myReader["HelpImage"] != DBNull.Value)
                             {
@@ -607,7 +607,7 @@ namespace WeltaRia.Data
                     using (SqlConnection Connection = GetSQLConnection())
                     {
                         SqlCommand myCommand;
-                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.MullOrientationStoredProcedures)
+                        if (m_eCurrentSchemaVersion >= DBSchemaVersions.ExtendedMulls)
                         {
                             bool bH = MullOrientations.Hmull == eOrientation;
                             string s = MullOrientations.Hmull.ToString();

@@ -783,10 +783,10 @@ namespace WeltaRia.Data
 							m_eCurrentSchemaVersion = GetDBSchema(pplusConn);
 						}
 
-						// From schema Version42 the backend measurement type comes from the
+						// From schema DatabaseBasedMeasurementType the backend measurement type comes from the
 						// database. The passed BackendType is the fallback when that lookup
 						// reports failure.
-						if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version42)
+						if (m_eCurrentSchemaVersion >= DBSchemaVersions.DatabaseBasedMeasurementType)
 						{
 							if (!LoadMeasurementType(ref m_eBackendType, pplusConn))
 							{
@@ -814,8 +814,8 @@ namespace WeltaRia.Data
 					}
 
 					// The translator is enabled only when requested and the schema is at least
-					// Version9. With an older schema, EnableTranslator is ignored.
-					m_bEnableTranslator = EnableTranslator && m_eCurrentSchemaVersion >= DBSchemaVersions.Version9;
+					// Translations. With an older schema, EnableTranslator is ignored.
+					m_bEnableTranslator = EnableTranslator && m_eCurrentSchemaVersion >= DBSchemaVersions.Translations;
 					if (m_bEnableTranslator)
 					{
 						m_oTranslator = new Translator(sDataBaseLocation, true, m_sCenterPointDB);

@@ -45,7 +45,7 @@ namespace WeltaRia.Data
                 // Older schemas lack these columns, so NULLs are selected in their place. The
                 // reader below then treats them as "no security setting, any context,
                 // FilterDirection false".
-                if (schemaVersion < DBSchemaVersions._107_RecordingClientGroupingIdentificationData)
+                if (schemaVersion < DBSchemaVersions.ProductListFilters)
                 {
                     sb.Append(", NULL as SecuritySettingName, NULL as ConfiguratorContext, NULL as FilterDirection");
                 }
@@ -54,7 +54,7 @@ namespace WeltaRia.Data
                     sb.Append(", SecuritySettingName, ConfiguratorContext, FilterDirection");
                 }
 
-                if (schemaVersion < DBSchemaVersions._112_ChangeProductFiltersFilterLevelToTinyInt)
+                if (schemaVersion < DBSchemaVersions.ProductFilterLevel)
                 {
                     // Before FilterLevel was a tinyint it is synthesized as 0. SQL Server Compact
                     // needs CByte rather than CAST, and GetValue(5) must yield a value that
@@ -161,7 +161,7 @@ namespace WeltaRia.Data
             var attrFormats = new Dictionary<int, AttributesTableFormat>();
             // Before schema 103 there is no format column and the dictionary stays empty. Callers
             // then fall back to Pivot for every group.
-            if (schemaVersion >= DBSchemaVersions._103_AttributesTableFormatField)
+            if (schemaVersion >= DBSchemaVersions.AttributeTableInternationalized)
             {
                 string sql = string.Empty;
                 // Any other table type leaves sql empty and returns an empty dictionary.
@@ -289,7 +289,7 @@ namespace WeltaRia.Data
                 // Only pivot tables carry EffectiveDate. Newest-first ordering plus ExecuteScalar
                 // means the most recent row dated on or before effectiveDate wins, and undated
                 // rows count as always in effect.
-                if (schemaVersion >= DBSchemaVersions._2_EffectiveDating &&
+                if (schemaVersion >= DBSchemaVersions.AttributeEffectiveDates &&
                     atf == AttributesTableFormat.Pivot)
                 {
                     sql += " AND (EffectiveDate <= @effectiveDate or EffectiveDate is null) ";
@@ -326,7 +326,7 @@ namespace WeltaRia.Data
 
                     // The date parameter is bound only when the pivot table's SQL references it;
                     // normalized SQL never adds the EffectiveDate clause.
-                    if (schemaVersion >= DBSchemaVersions._2_EffectiveDating)
+                    if (schemaVersion >= DBSchemaVersions.AttributeEffectiveDates)
                     {
                         DBFactory.AddParameterDate(cmd, "@effectiveDate", effectiveDate);
                     }
@@ -372,7 +372,7 @@ namespace WeltaRia.Data
 
             // Before schema 68 nothing is hidden, and the centralized rule set is not consulted at
             // all.
-            if (schemaVersion >= DBSchemaVersions._68_UnitSeriesInProductFilters)
+            if (schemaVersion >= DBSchemaVersions.ProductFilters)
             {
                 filterWindowSets = GetRecordsHiddenByProductFilters(
                     client,
@@ -412,7 +412,7 @@ namespace WeltaRia.Data
                 return null;
             }
 
-            if (schemaVersion < DBSchemaVersions._39_EntryDoorSlabDefinitions)
+            if (schemaVersion < DBSchemaVersions.EntryDoorTemplates)
             {
                 return null;
             }
@@ -514,7 +514,7 @@ namespace WeltaRia.Data
                 return null;
             }
 
-            if (schemaVersion < DBSchemaVersions._39_EntryDoorSlabDefinitions)
+            if (schemaVersion < DBSchemaVersions.EntryDoorTemplates)
             {
                 return null;
             }
@@ -540,7 +540,7 @@ namespace WeltaRia.Data
             var whereClause = new StringBuilder("WHERE ");
             // Before schema 67 slabs are keyed only by call size, not by group; those schemas
             // assume CallWidth and CallHeight are set.
-            if (schemaVersion < DBSchemaVersions._67_EntryDoorSlabConfigurations)
+            if (schemaVersion < DBSchemaVersions.WindowsetCallSizes)
             {
                 whereClause.AppendLine("SD.CallWidth = @CallWidthId AND SD.CallHeight = @CallHeightId");
             }
@@ -569,7 +569,7 @@ namespace WeltaRia.Data
 
             using (var cmd = connection.Connection.CreateCommand())
             {
-                if (schemaVersion < DBSchemaVersions._67_EntryDoorSlabConfigurations)
+                if (schemaVersion < DBSchemaVersions.WindowsetCallSizes)
                 {
                     DBFactory.AddParameterGuid(cmd, "@CallWidthId", parameters.CallWidth.ID, localDataProviderType);
                     DBFactory.AddParameterGuid(cmd, "@CallHeightId", parameters.CallHeight.ID, localDataProviderType);

@@ -1547,7 +1547,7 @@ namespace WeltaRia.DECGraphic
         {
             switch (Limitation.LimitationType)
             {
-                case LimitationTypes.Question:
+                case LimitationTypes.LimitationQuestion:
                     {
                         Guid WindowID = System.Guid.Empty;
                         AWindowset ws = null;

@@ -555,7 +555,7 @@ namespace WeltaRia
 				lstTableNames.Add(TranslationTables.Tree);
 
 				// A null schema version means "newest" and includes every version-gated table.
-				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.SchemaVersion49)
+				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.ProductSelectionSectionTranslations)
 				{
 					lstTableNames.Add(TranslationTables.ConfiguratorSettings);
 				}
@@ -570,7 +570,7 @@ namespace WeltaRia
 				lstTableNames.Add(TranslationTables.Discounts);
 				lstTableNames.Add(TranslationTables.PriceMods);
 				
-				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.SchemaVersion74)
+				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.UITranslations)
 				{
 					lstTableNames.Add(TranslationTables.StandardPKMessages);
 					lstTableNames.Add(TranslationTables.DetailDrawings);
@@ -579,7 +579,7 @@ namespace WeltaRia
 					lstTableNames.Add(TranslationTables.NomenclatureVersionsToWindowSets);
 				}
 
-				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.SchemaVersion56)
+				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.LimitationPKRules)
 				{
 					lstTableNames.Add(TranslationTables.RuleActions_Limitations);
 					lstTableNames.Add(TranslationTables.LimitationDimLookupMessage);
@@ -587,14 +587,14 @@ namespace WeltaRia
 					lstTableNames.Add(TranslationTables.LimitationRangeLookupMessage);
 				}
 
-				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.SchemaVersion82)
+				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.MarketingText)
 				{
 					lstTableNames.Add(TranslationTables.ProductTreeMarketingText);
 				}
 
 				lstTableNames.Add(TranslationTables.Templates);
 
-				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.SchemaVersion95)
+				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.ProductLists)
 				{
 					lstTableNames.Add(TranslationTables.ProductLists);
 					lstTableNames.Add(TranslationTables.ProductListQuestions);
@@ -605,20 +605,20 @@ namespace WeltaRia
 
 				// Checks are independent, so their order here does not matter; the final sort
 				// decides the output order.
-				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.SchemaVersion108)
+				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.ProductListKeywords)
 				{
 					lstTableNames.Add(TranslationTables.ProductListKeywords);
 				}
 
-				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.SchemaVersion99)
+				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.StepsTranslations)
 				{
 					lstTableNames.Add(TranslationTables.Steps);
 				}
-				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.SchemaVersion100)
+				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.StandardSizeRecAwardsTranslations)
 				{
 					lstTableNames.Add(TranslationTables.StandardSizeRecAwards);
 				}
-				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.SchemaVersion101)
+				if (!currentSchemaVersion.HasValue || currentSchemaVersion >= DBSchemaVersions.CallSizeGridHeadersTranslations)
 				{
 					lstTableNames.Add(TranslationTables.CallSizeGridHeaders);
 				}
@@ -979,7 +979,7 @@ namespace WeltaRia
 		{
 			// Before schema 70 a single empty placeholder entry with LCID 0 is registered instead
 			// of querying.
-			if (GetDBSchemaVersion(connection, RemoteMode) < DBSchemaVersions.SchemaVersion70)
+			if (GetDBSchemaVersion(connection, RemoteMode) < DBSchemaVersions.PriceModsTranslations)
 			{
 				TranslationHelper.AddPriceModsTranslation(0, string.Empty, string.Empty);
 				return;
@@ -1016,9 +1016,9 @@ namespace WeltaRia
 
 		private DBSchemaVersions GetDBSchemaVersion(IDbConnection Connection, bool RemoteMode)
 		{
-			// Any query error or null result leaves NotLoaded, which is then treated as schema
+			// Any query error or null result leaves NotSet, which is then treated as schema
 			// version 1.
-			DBSchemaVersions currentSchemaVersion = DBSchemaVersions.NotLoaded;
+			DBSchemaVersions currentSchemaVersion = DBSchemaVersions.NotSet;
 			try
 			{
 				using (System.Data.IDbCommand command = Connection.CreateCommand())
@@ -1037,10 +1037,10 @@ namespace WeltaRia
 			{
 			}
 
-			if(currentSchemaVersion == DBSchemaVersions.NotLoaded)
+			if(currentSchemaVersion == DBSchemaVersions.NotSet)
 			{
 				// we assume that configurations with no schema defined are version 1
-				currentSchemaVersion = DBSchemaVersions.SchemaVersion01;
+				currentSchemaVersion = DBSchemaVersions.Initial;
 			}
 
 			return currentSchemaVersion;
