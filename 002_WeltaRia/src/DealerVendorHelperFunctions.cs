@@ -277,7 +277,7 @@ namespace WeltaRia
 
             // The reorder prompt is shown at most once: ForceReorderFromVendor is set so later
             // merges skip it.
-            if (bListChanged && DealerQuote.Status == QuoteStatus.Processed && !DealerQuote.ForceReorderFromVendor)
+            if (bListChanged && DealerQuote.Status == QuoteStatus.Ordered && !DealerQuote.ForceReorderFromVendor)
             {
                 ZALDETIABox.Show(DealerVendorResource.Strings.VendorReorderMessage, DealerVendorResource.Strings.MergeDataFromVendor);
                 DealerQuote.ForceReorderFromVendor = true;
@@ -437,7 +437,7 @@ namespace WeltaRia
             {
                 // Service lines are left out of the unmatched list; unmatched ones are carried
                 // over below instead of being paired.
-                if (line.ConfiguratorType != ConfiguratorTypes.Service)
+                if (line.ConfiguratorType != ConfiguratorTypes.ServiceOrder)
                 {
                     listOldLIDs.Add(line.LineItemID);
                 }
@@ -461,7 +461,7 @@ namespace WeltaRia
                 else
                 {
                     // This is a service line.  Don't leave the ref to an old LIM. 
-                    if (oldLine.ConfiguratorType == ConfiguratorTypes.Service)
+                    if (oldLine.ConfiguratorType == ConfiguratorTypes.ServiceOrder)
                     {
                         // The dealer's service line is moved onto the new LIM, and any handler
                         // resizes it to the LIM quantity.
@@ -536,18 +536,18 @@ namespace WeltaRia
 
                 // A vendor-independent cancellation is reapplied when the vendor line itself is
                 // not canceled.
-                if (oldLine.VendorIndependentCanceled == CanceledStatus.Canceled && newLine.Canceled == CanceledStatus.NotCanceled)
+                if (oldLine.VendorIndependentCanceled == CanceledStatus.True && newLine.Canceled == CanceledStatus.False)
                 {
                     newLine.Canceled = oldLine.Canceled;
                     newLine.VendorIndependentCanceled = oldLine.VendorIndependentCanceled;
                 }
-                else if (oldLine.VendorIndependentCanceled == CanceledStatus.Canceled && newLine.Canceled != CanceledStatus.NotCanceled)
+                else if (oldLine.VendorIndependentCanceled == CanceledStatus.True && newLine.Canceled != CanceledStatus.False)
                 {
                     // If we go here, the line was forced to cancel by vendor independent configuration.
                     // If the configurator unselects itself or a different configurator overrides the quantity to be non-zero we need to remove 
                     // the "Vendor Independant Canceled" status.
-                    newLine.Canceled = CanceledStatus.Canceled;
-                    newLine.VendorIndependentCanceled = CanceledStatus.NotCanceled;
+                    newLine.Canceled = CanceledStatus.True;
+                    newLine.VendorIndependentCanceled = CanceledStatus.False;
                 }
             }
 

@@ -194,8 +194,8 @@ namespace WeltaRia
                             clsQuotation oQuotation = new clsQuotation();
                             oQuotation.LoadSerialization(output.SerializedQuoteXML);
                             // The vendor may close the quote without booking it. Only a returned
-                            // status of qsBK counts as success.
-                            if (oQuotation.Status != QuoteStatus.qsBK)
+                            // status of Booked counts as success.
+                            if (oQuotation.Status != QuoteStatus.Booked)
                             {
                                 ErrorMessages.AddErrorMessage("" + "Booking failed");
                                 bRetVal = false;
@@ -294,8 +294,8 @@ namespace WeltaRia
                         {
                             clsQuotation oQuotation = new clsQuotation();
                             oQuotation.LoadSerialization(output.SerializedQuoteXML);
-                            // Contracting succeeds only when the returned quote has status qsCO.
-                            if (oQuotation.Status != QuoteStatus.qsCO)
+                            // Contracting succeeds only when the returned quote has status Contracted.
+                            if (oQuotation.Status != QuoteStatus.Contracted)
                             {
                                 ErrorMessages.AddErrorMessage("" + "Contract failed");
                                 bRetVal = false;
@@ -428,8 +428,8 @@ namespace WeltaRia
                         {
                             clsQuotation oQuotation = new clsQuotation();
                             oQuotation.LoadSerialization(output.SerializedQuoteXML);
-                            // Certification succeeds only when the returned quote has status qsCE.
-                            if (oQuotation.Status != QuoteStatus.qsCE)
+                            // Certification succeeds only when the returned quote has status Certified.
+                            if (oQuotation.Status != QuoteStatus.Certified)
                             {
                                 ErrorMessages.AddErrorMessage("" + "Certification failed");
                                 bRetVal = false;
@@ -479,8 +479,8 @@ namespace WeltaRia
                         {
                             clsQuotation oQuotation = new clsQuotation();
                             oQuotation.LoadSerialization(output.SerializedQuoteXML);
-                            // Ordering succeeds only when the returned quote has status qsOR.
-                            if (oQuotation.Status != QuoteStatus.qsOR)
+                            // Ordering succeeds only when the returned quote has status Ordered.
+                            if (oQuotation.Status != QuoteStatus.Ordered)
                             {
                                 ErrorMessages.AddErrorMessage("" + "Order failed");
                                 bRetVal = false;
@@ -530,8 +530,8 @@ namespace WeltaRia
                         {
                             clsQuotation oQuotation = new clsQuotation();
                             oQuotation.LoadSerialization(output.SerializedQuoteXML);
-                            // Engineering succeeds only when the returned quote has status qsNG.
-                            if (oQuotation.Status != QuoteStatus.qsNG)
+                            // Engineering succeeds only when the returned quote has status Engineering.
+                            if (oQuotation.Status != QuoteStatus.Engineering)
                             {
                                 ErrorMessages.AddErrorMessage("" + "Engineer Quote Failed");
                                 bRetVal = false;

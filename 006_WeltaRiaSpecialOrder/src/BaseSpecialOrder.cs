@@ -797,7 +797,7 @@ namespace WeltaRia.SpecialOrder
                 foreach (clsLineItem li in m_oLIM.LineItems)
                 {
                     sDocuments += li.SpecialOrderChangesDocument + "|||";
-                    bReadOnly |= li.Canceled == ZALDETIA.CommonLibrary.Quotation.CanceledStatus.Canceled;
+                    bReadOnly |= li.Canceled == ZALDETIA.CommonLibrary.Quotation.CanceledStatus.True;
                     lineNumHT.Add(li.Number, li.LineItemID);
                 }
 

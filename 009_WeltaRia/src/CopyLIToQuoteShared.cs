@@ -60,7 +60,7 @@ namespace WeltaRia
             // Pivot 16837468 - don't allow vendor lines to be copied.
             // Just check if the line came from DealerVendor.  (For now, ignore possibility
             // that LineSourceID might not be set right for older vendor lines.)
-            if (sourceLIM.IsDealerVendorLine && sourceLIM.ReturnLIM == ReturnLIMTypes.NotReturn)
+            if (sourceLIM.IsDealerVendorLine && sourceLIM.ReturnLIM == ReturnLIMTypes.None)
             {
                 CommonLibrary.ZALDETIABox.Show(CenterpointResources.Strings.VendorLinesCannotBeCopied, CenterpointQuoteControlsResources.Strings.CopyLineCaption);
                 return false;
@@ -351,7 +351,7 @@ namespace WeltaRia
 
             // Return lines are rejected only after cloning, but before any state is changed on the
             // target quote.
-            if (addParams.SourceLIM.ReturnLIM != ReturnLIMTypes.NotReturn)
+            if (addParams.SourceLIM.ReturnLIM != ReturnLIMTypes.None)
             {
                 CommonLibrary.ZALDETIABox.Show(Strings.CannotCopyAReturnLineItemToAnotherQuote, Strings.Returns, System.Windows.Forms.MessageBoxButtons.OK);
                 return null;
@@ -548,7 +548,7 @@ namespace WeltaRia
                                 //Pivot 16485652 - new error message if line is not-useable due to product group filtering
                                 switch (copiedLIM.UseablePermission)
                                 {
-                                    case UseablePermissions.ProductGroupFiltering:
+                                    case UseablePermissions.NotValidForProductGroup:
                                         strMsg = Strings.ThisLineItemCannotBeCopiedDueProductGroupFiltering;
 
                                         var productGroupParams = new OverrideProductGroupFailMessageParamInfo(strMsg, copiedLIM);
@@ -558,11 +558,11 @@ namespace WeltaRia
                                         }
                                         break;
 
-                                    case UseablePermissions.InvalidPricing:
+                                    case UseablePermissions.PricingNotValid:
                                         strMsg = Strings.ThisLineItemCannotBeCopiedDueToInvalidPricing;
                                         break;
 
-                                    case UseablePermissions.StartStopDates:
+                                    case UseablePermissions.NotValidForStartStopDate:
                                         strMsg = Strings.ThisLineItemCannotBeCopiedDueToStartStopDateFiltering;
                                         break;
                                 }
@@ -834,14 +834,14 @@ namespace WeltaRia
             //Performance Analysis monitoring - save all performance data at once, after the first setup charge insert.
             if (result && timeStart != DateTime.MinValue)
             {
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(timeStart, DateTime.Now, TimedInfoOperation.CopyLineItemMaster, true, ConfiguratorTypes.Unknown, false, copiedLIM.BrandID);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(timeStart, DateTime.Now, TimedInfoOperation.CopyLineItemMaster, true, ConfiguratorTypes.ErrorCode, false, copiedLIM.BrandID);
             }
             if (result)
             {
                 foreach (clsLineItem oLI in copiedLIM)
                 {
                     if (oLI.InstallationCharges.Count > 0)
-                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.CopyLineItemWithSetupCharge, true, ConfiguratorTypes.Unknown, null, false, "", copiedLIM.BrandID);
+                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.CopyLineItemWithSetupCharge, true, ConfiguratorTypes.ErrorCode, null, false, "", copiedLIM.BrandID);
                 }
             }
 

@@ -162,7 +162,7 @@ namespace WeltaRia
 				{
 					clsLineItem oNextLineItem = ToBeProcessedLineItems.Pop();
 					oNextLineItem.Deleted = false;
-					oNextLineItem.Canceled = CanceledStatus.NotCanceled;
+					oNextLineItem.Canceled = CanceledStatus.False;
 					oNextLineItem.POLineItem.ErrorMessage1 = "";
 					oNextLineItem.POLineItem.ErrorMessage2 = "";
 					oNextLineItem.POLineItem.RelatedOrderNumber = "";

@@ -1958,7 +1958,7 @@ namespace WeltaRia
                 foreach (clsLineItem li in oLIM.LineItems)
                 {
                     li.PriceAdjustmentFactor = oQuote.PriceAdjustmentFactor;
-                    if (ct == ConfiguratorTypes.WinDoor)
+                    if (ct == ConfiguratorTypes.WindowAndDoor)
                     {
                         // Set unit of measure on double door
                         li.SetWindowAndDoorConfiguratorUnitOfMeasure();
@@ -1973,7 +1973,7 @@ namespace WeltaRia
 
                     if (oAppObject.AppConfig.DisallowCustomerMarkupForManualLines)
                     {
-                        if (li.ConfiguratorType == ConfiguratorTypes.Manual)
+                        if (li.ConfiguratorType == ConfiguratorTypes.ManualLineType)
                         {
                             li.Discountable = false;
                         }
@@ -2024,7 +2024,7 @@ namespace WeltaRia
                                                                         oAppObject, bUseCustomerListPriceCodes);
 
             //If the customer hasn't ordered yet and we added lines, re-number the quote.
-            if (bSuccess && oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Order)
+            if (bSuccess && oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Ordered)
             {
                 oQuote.ResetLineItemMasterNumber();
             }
@@ -2073,7 +2073,7 @@ namespace WeltaRia
             bool AllowAccessoryReadOnly =
                 oAppObject.User
                 .ValidateSecurity("DisplayPOLineItems") &&
-                (oQuote.Status == QuoteStatus.Order || oQuote.Status == QuoteStatus.Bid) && oLIM.Quantity > 0 &&
+                (oQuote.Status == QuoteStatus.Ordered || oQuote.Status == QuoteStatus.Bid) && oLIM.Quantity > 0 &&
                 !oAppObject.User.Manufacturer;
             ConfiguratorStructList ConfiguratorList = oAppObject.LocalDataAccess.GetAllConfigurators(true, false);
             Hashtable htConfigurators = new Hashtable();
@@ -2368,7 +2368,7 @@ namespace WeltaRia
 									if((oQuote.Status == QuoteStatus.Prospect || oQuote.Status == QuoteStatus.Quote 
 										|| oQuote.Status == QuoteStatus.Memo) )
                                     {
-                                        if (bNotAccMode || oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Order)
+                                        if (bNotAccMode || oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Ordered)
                                         {
                                             oQuote.ResetLineItemMasterNumber();
                                         }
@@ -2377,7 +2377,7 @@ namespace WeltaRia
                                             oLIM.Number = lineItemNumber;
                                         }
 									}
-									else if(oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Order)
+									else if(oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Ordered)
                                     {
                                         oQuote.ResetLineItemMasterNumber();
                                     }
@@ -2448,11 +2448,11 @@ namespace WeltaRia
                                 oQuote.EditLineItemMaster(oLIM);
 
                                 if ((oQuote.Status == QuoteStatus.Prospect || oQuote.Status == QuoteStatus.Quote)
-                                    && (bNotAccMode || oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Order))
+                                    && (bNotAccMode || oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Ordered))
                                 {
                                     oQuote.ResetLineItemMasterNumber();
                                 }
-                                else if (oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Order)
+                                else if (oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Ordered)
                                 {
                                     oQuote.ResetLineItemMasterNumber();
                                 }
@@ -2583,11 +2583,11 @@ namespace WeltaRia
 									    oQuote.EditLineItemMaster(oLIM);
 
 									    if((oQuote.Status == QuoteStatus.Prospect || oQuote.Status == QuoteStatus.Quote)
-                                            && (bNotAccMode || oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Order))
+                                            && (bNotAccMode || oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Ordered))
                                         {
                                             oQuote.ResetLineItemMasterNumber();
                                         }
-									    else if(oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Order)
+									    else if(oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Ordered)
                                         {
                                             oQuote.ResetLineItemMasterNumber();
                                         }

@@ -1281,7 +1281,7 @@ namespace WeltaRia
                         }
                         break;
                     case CenterpointProjectGridFields.LastModified:
-                        displayValue = quote.OtherDisplayValues.GetField(ProjectTreeFieldType.LastUpdatedOn);
+                        displayValue = quote.OtherDisplayValues.GetField(ProjectTreeFieldType.LastModified);
                         if (displayValue != null)
                         {
                             // Dates display as short date strings but sort on their tick count in
@@ -1300,7 +1300,7 @@ namespace WeltaRia
                         }
                         break;
                     case CenterpointProjectGridFields.PONumber:
-                        displayValue = quote.OtherDisplayValues.GetField(ProjectTreeFieldType.CustomerPO);
+                        displayValue = quote.OtherDisplayValues.GetField(ProjectTreeFieldType.PONumber);
                         if (displayValue != null)
                         {
                             row.Cells[col.Key].Value = displayValue.FieldData;
@@ -1348,7 +1348,7 @@ namespace WeltaRia
                         // A quote that is neither ordered nor cancelled but is in the workflow
                         // queue (WorkflowQueueStatus > 0) is shown as ordered to users with the
                         // OrderStartWorkflow right.
-                        if (displayStatus != QuoteStatus.QuoteOrdered && displayStatus != QuoteStatus.QuoteCancelled)
+                        if (displayStatus != QuoteStatus.QuoteOrdered && displayStatus != QuoteStatus.Canceled)
                         {
                             if (quote.WorkflowQueueStatus > 0 && m_oAppObject.User.ValidateSecurity("OrderStartWorkflow"))
                             {
@@ -1470,7 +1470,7 @@ namespace WeltaRia
         {
             if (stopUpdates)
                 iGridProjects.BeginUpdate();
-            if (m_bShowErrorsOnly && quote.QuoteError == QuoteErrors.NoError)
+            if (m_bShowErrorsOnly && quote.QuoteError == QuoteErrors.None)
             {
                 return;
             }
@@ -1786,7 +1786,7 @@ namespace WeltaRia
                                     NewQuoteMenuItem.Visible = bAllowQuoteCreation;
                                     menuItemNewPO.Enabled = true;
                                     NewQuoteFromQuoteMenuItem.Enabled = true;
-                                    if (quote.QuoteError != QuoteErrors.NoError)
+                                    if (quote.QuoteError != QuoteErrors.None)
                                     {
                                         ViewErrorMenuItem.Visible = true;
                                     }
@@ -1830,7 +1830,7 @@ namespace WeltaRia
                                             break;
                                     }
                                     //You don't want to save over an order if it can never be changed.
-                                    if (((m_oAppObject.AppConfig.DisableResaveOrderedQuote && quote.QuoteStatus == QuoteStatus.QuoteOrdered) || (m_oAppObject.AppConfig.DisableReSaveOrderHeldQuote && quote.QuoteStatus == QuoteStatus.QuoteOrderHold)) && !this.IsQuoteOpen(quote.QuoteID))
+                                    if (((m_oAppObject.AppConfig.DisableResaveOrderedQuote && quote.QuoteStatus == QuoteStatus.QuoteOrdered) || (m_oAppObject.AppConfig.DisableReSaveOrderHeldQuote && quote.QuoteStatus == QuoteStatus.OrderHeld)) && !this.IsQuoteOpen(quote.QuoteID))
                                     {
                                         UpdatePKMenuItem.Enabled = false;
                                     }
@@ -1853,12 +1853,12 @@ namespace WeltaRia
                                     mnuItmRevertToActive.Visible = this.m_oProgrammingPoints.AllowRevertToActiveOnQuote(quote.QuoteStatus);
                                     mnuItmRevertToActive.Enabled = mnuItmRevertToActive.Visible;
 
-                                    if (quote.QuoteError != QuoteErrors.NoError)
+                                    if (quote.QuoteError != QuoteErrors.None)
                                     {
                                         ViewErrorMenuItem.Visible = true;
                                         ClearErrorMenuItem.Visible = true;
                                     }
-                                    if (quote.QuoteStatus == QuoteStatus.QuoteCertified)
+                                    if (quote.QuoteStatus == QuoteStatus.Certified)
                                     {
                                         menuItemRemoveCertify.Visible = true;
                                     }
@@ -1903,7 +1903,7 @@ namespace WeltaRia
                                         }
                                     }
 
-                                    if (quote.QuoteStatus == QuoteStatus.QuoteCancelled)
+                                    if (quote.QuoteStatus == QuoteStatus.Canceled)
                                     {
                                         if (bBooked)
                                         {
@@ -1974,7 +1974,7 @@ namespace WeltaRia
                                     }
                                     if (m_oAppObject.AppConfig.EnableQuoteVerificationQueue)
                                     {
-                                        if (quote.QuoteStatus == QuoteStatus.WaitingForVerification)
+                                        if (quote.QuoteStatus == QuoteStatus.PendingVerification)
                                         {
                                             this.UpdatePKMenuItem.Enabled = false;
                                         }
@@ -2021,7 +2021,7 @@ namespace WeltaRia
                                     if (m_oAppObject.User.Manufacturer && (m_oAppObject.User.ValidateSecurity("CanVerifyQuotes")))
                                     {
                                         this.mnuRemoveFromVerificationQueue.Visible = true;
-                                        if (quote.QuoteStatus != QuoteStatus.WaitingForVerification)
+                                        if (quote.QuoteStatus != QuoteStatus.PendingVerification)
                                         {
                                             //don't enable if not waiting for verification
                                             this.mnuRemoveFromVerificationQueue.Enabled = false;
@@ -2140,7 +2140,7 @@ namespace WeltaRia
                             {
                                 menuItemPrint.Enabled = true;
                             }
-                            if (quote.QuoteError != QuoteErrors.NoError)
+                            if (quote.QuoteError != QuoteErrors.None)
                             {
                                 ViewErrorMenuItem.Visible = true;
                             }
@@ -2148,7 +2148,7 @@ namespace WeltaRia
                             {
                                 menuItemDPRatings.Enabled = true;
                                 menuItemDPRatings.Visible = m_oAppObject.AppConfig.CalculateDPRatings && m_oAppObject.User.ValidateSecurity("CalculateDPRatings");
-                                if (quote.QuoteError != QuoteErrors.NoError)
+                                if (quote.QuoteError != QuoteErrors.None)
                                 {
                                     ClearErrorMenuItem.Visible = true;
                                 }
@@ -2168,11 +2168,11 @@ namespace WeltaRia
                                 {
                                     UpdatePKMenuItem.Enabled = false;
                                 }
-                                else if (m_oAppObject.AppConfig.EnableQuoteVerificationQueue && quote.QuoteStatus == QuoteStatus.WaitingForVerification)
+                                else if (m_oAppObject.AppConfig.EnableQuoteVerificationQueue && quote.QuoteStatus == QuoteStatus.PendingVerification)
                                 {
                                     UpdatePKMenuItem.Enabled = false;
                                 }
-                                else if (((m_oAppObject.AppConfig.DisableResaveOrderedQuote && quote.QuoteStatus == QuoteStatus.QuoteOrdered) || (m_oAppObject.AppConfig.DisableReSaveOrderHeldQuote && quote.QuoteStatus == QuoteStatus.QuoteOrderHold)) && !this.IsQuoteOpen(quote.QuoteID))
+                                else if (((m_oAppObject.AppConfig.DisableResaveOrderedQuote && quote.QuoteStatus == QuoteStatus.QuoteOrdered) || (m_oAppObject.AppConfig.DisableReSaveOrderHeldQuote && quote.QuoteStatus == QuoteStatus.OrderHeld)) && !this.IsQuoteOpen(quote.QuoteID))
                                 {
                                     UpdatePKMenuItem.Enabled = false;
                                 }
@@ -2234,7 +2234,7 @@ namespace WeltaRia
             ProjectGridDisplayQuoteInfo quote = (ProjectGridDisplayQuoteInfo)iGridProjects.Rows[e.RowIndex].Tag;
             if (gridCell.ColKey == Convert.ToInt32(CenterpointProjectGridFields.LastModified).ToString())
             {
-                DisplayValue displayValue = quote.OtherDisplayValues.GetField(ProjectTreeFieldType.LastUpdatedOn);
+                DisplayValue displayValue = quote.OtherDisplayValues.GetField(ProjectTreeFieldType.LastModified);
                 if(displayValue != null)
                 {
                     e.Value = ProjectControlGridHelpers.ConvertToOutlookStyleDate(displayValue.FieldData);
@@ -2378,7 +2378,7 @@ namespace WeltaRia
                         }
                         return;
                     }
-                    else if (SelectedQuote != null && (quote.ChildType == ChildQuoteTypes.TemplateOption && quote.QuoteError != QuoteErrors.NoError))
+                    else if (SelectedQuote != null && (quote.ChildType == ChildQuoteTypes.TemplateOption && quote.QuoteError != QuoteErrors.None))
                     {
                         FormViewMessage formViewMessage = new FormViewMessage(m_oAppObject.DataAccess.GetQuoteErrorMessage(quote.QuoteID));
                         formViewMessage.ShowDialog();
@@ -2953,10 +2953,10 @@ namespace WeltaRia
                     {
                         // The action toggles: a cancelled quote is uncancelled, and anything else
                         // is cancelled.
-                        CanceledStatus CS = CanceledStatus.Uncanceled;
-                        if (((ProjectGridDisplayQuoteInfo)gridRow.Tag).QuoteStatus != QuoteStatus.QuoteCancelled)
+                        CanceledStatus CS = CanceledStatus.False;
+                        if (((ProjectGridDisplayQuoteInfo)gridRow.Tag).QuoteStatus != QuoteStatus.Canceled)
                         {
-                            CS = CanceledStatus.Canceled;
+                            CS = CanceledStatus.True;
                         }
                         SetQuoteCancelledStatus(((ProjectGridDisplayQuoteInfo)gridRow.Tag).QuoteID, CS);
                         if (m_oAppObject.User.Manufacturer)

@@ -143,7 +143,7 @@ namespace WeltaRia
 			// assigns a value, so callers get a valid image index.
 			int retVal = -1;
 
-			bool isError = !(QuoteErrors == QuoteErrors.NoError);
+			bool isError = !(QuoteErrors == QuoteErrors.None);
 			bool isFlagged = !(QuoteFlags == QuoteFlags.None);
 
 			#region Child Types
@@ -289,7 +289,7 @@ namespace WeltaRia
 				case QuoteStatus.PendingCreditHold:
 					retVal = IMAGEINDEX_PENDINGCREDITHOLD;
 					break;
-				case QuoteStatus.PendingPrepaidNumberEntry:
+				case QuoteStatus.PendingPrePayNumber:
 					retVal = IMAGEINDEX_PENDINGPREPAYNUMBER;
 					break;
 				case QuoteStatus.Canceled:
@@ -335,7 +335,7 @@ namespace WeltaRia
 				case QuoteStatus.Contracted:
 					if (isError)
 					{
-						// Contracted, Booked and PendingBooking quotes with errors reuse the
+						// Contracted, Booked and PendingBooked quotes with errors reuse the
 						// Active images, so dirty and flag state still pick among the four error
 						// variants.
 						goto case QuoteStatus.Active;
@@ -364,7 +364,7 @@ namespace WeltaRia
 						}
 					}
 					break;
-				case QuoteStatus.PendingBooking:
+				case QuoteStatus.PendingBooked:
 					if (isError)
 					{
 						goto case QuoteStatus.Active;

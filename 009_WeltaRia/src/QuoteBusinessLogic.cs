@@ -222,7 +222,7 @@ namespace WeltaRia
                         currentQuote.eOpenedLockStatus = OpenedLockStatus.NotLocked;
                         // The user is warned only when there were unsaved edits, because the quote
                         // now reflects the database copy plus the ship date and PO status changes.
-                        if (currentQuote.eIsDirty == DirtyStatus.DocumentDirty)
+                        if (currentQuote.eIsDirty == DirtyStatus.Heavy)
                         {
 
                             ZALDETIABox.Show(CenterpointResources.Strings.WarrantyOrderUpdateWarning, CenterpointResources.Strings.QuoteValidation,
@@ -247,7 +247,7 @@ namespace WeltaRia
         public bool ValidQuote(clsQuotation quote, QuoteStatus targetStatus, IWin32Window owningWindow)
         {
             // Quotes that are not open on screen are treated as not dirty.
-            DirtyStatus isDirty = m_oCurrentQuoteDic.ContainsKey(quote.QuotationID) ? m_oCurrentQuoteDic[quote.QuotationID].eIsDirty : DirtyStatus.NotDirty;
+            DirtyStatus isDirty = m_oCurrentQuoteDic.ContainsKey(quote.QuotationID) ? m_oCurrentQuoteDic[quote.QuotationID].eIsDirty : DirtyStatus.None;
             ValidQuoteResult result = new ValidQuoteResult();
             foreach (var message in ValidQuoteBizLogic(quote, targetStatus, result, isDirty))
             {
@@ -456,7 +456,7 @@ namespace WeltaRia
             }
             else if (dialogResult == DialogResult.No && bQuoteIsCurrent)
             {
-                oCQ.eIsDirty = DirtyStatus.DocumentDirty;
+                oCQ.eIsDirty = DirtyStatus.Heavy;
                 m_oCurrentQuoteDic[oQuote.QuotationID] = oCQ;
                 //Need to update the icons to flag the quote as "dirty".
                 CurrentUpdateToolbarButtons(oQuote);

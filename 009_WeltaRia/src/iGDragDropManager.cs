@@ -358,7 +358,7 @@ namespace WeltaRia
                 if (!m_oAppObject.User.Manufacturer)
                 {
                     m_oAppObject.DataAccess.UpdateQuoteDirtyBit
-                    (Quote.QuotationID, LocalQuoteDirtyBit.DirtyQuote);
+                    (Quote.QuotationID, LocalQuoteDirtyBit.UploadToServer);
                 }
                 // Invoke throws when no handler is attached to Form_UpdateAfterCopy.
                 Form_UpdateAfterCopy.Invoke(Quote);

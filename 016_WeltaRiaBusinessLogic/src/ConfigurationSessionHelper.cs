@@ -897,13 +897,13 @@ namespace WeltaRia.BusinessLogic
             switch (finishType)
             {
                 case FinishTypes.FinishAndExit:
-                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.ConfigureFinish, true, ConfiguratorTypes.Standard, 1, true, selectedBrandID);
+                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.ConfigureFinish, true, ConfiguratorTypes.WindowAndDoor, 1, true, selectedBrandID);
                     break;
                 case FinishTypes.FinishAndNew:
-                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.ConfigureFinishAndNew, true, ConfiguratorTypes.Standard, 1, true, selectedBrandID);
+                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.ConfigureFinishAndNew, true, ConfiguratorTypes.WindowAndDoor, 1, true, selectedBrandID);
                     break;
                 case FinishTypes.FinishAndCopy:
-                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.ConfigureFinishAndCopy, true, ConfiguratorTypes.Standard, 1, true, selectedBrandID);
+                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.ConfigureFinishAndCopy, true, ConfiguratorTypes.WindowAndDoor, 1, true, selectedBrandID);
                     break;
             }
 
@@ -914,17 +914,17 @@ namespace WeltaRia.BusinessLogic
                 if (context == ConfigurationSessionContexts.EditLine)
                 {
                     AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(configurationStartTime,
-                        now, TimedInfoOperation.ConfigureEdit, true, ConfiguratorTypes.Standard,
+                        now, TimedInfoOperation.ConfigureEdit, true, ConfiguratorTypes.WindowAndDoor,
                         Windowset.GetIdentifierForWindowSetList(windowGroup.WindowSets),
                         configInfo.ConfiguratorAppObject.ConfiguratorSessionID, true, selectedBrandID);
                 }
                 AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(configurationStartTime,
-                    now, TimedInfoOperation.ConfigureTotal, true, ConfiguratorTypes.Standard,
+                    now, TimedInfoOperation.ConfigureTotal, true, ConfiguratorTypes.WindowAndDoor,
                     Windowset.GetIdentifierForWindowSetList(windowGroup.WindowSets),
                     configInfo.ConfiguratorAppObject.ConfiguratorSessionID, true, selectedBrandID);
                 AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(configurationStartTime,
                     now, TimedInfoOperation.ConfigureUntilFinishClick, true,
-                    ConfiguratorTypes.Standard, Windowset.GetIdentifierForWindowSetList(windowGroup.WindowSets),
+                    ConfiguratorTypes.WindowAndDoor, Windowset.GetIdentifierForWindowSetList(windowGroup.WindowSets),
                     configInfo.ConfiguratorAppObject.ConfiguratorSessionID, true, selectedBrandID);
             }
 
@@ -934,36 +934,36 @@ namespace WeltaRia.BusinessLogic
                 {
                     if (BusinessLogicQandA.GetIfWindowsetEnteredByOverallSize(ws))
                     {
-                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.WindowSizeCB, true, ConfiguratorTypes.Standard, 1, true);
+                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.WindowSizeCB, true, ConfiguratorTypes.WindowAndDoor, 1, true);
                     }
                     if (BusinessLogicQandA.GetIfWindowsetUsedStandardSizeRecommendation(ws))
                     {
-                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.UsedStandardSizeRecommendationCB, true, ConfiguratorTypes.Standard, 1, true);
+                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.UsedStandardSizeRecommendationCB, true, ConfiguratorTypes.WindowAndDoor, 1, true);
                     }
                 }
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numAnswerClicks, OperationAverageType.ConfigureNumAnswerClicks, true, ConfiguratorTypes.Standard, true, selectedBrandID);
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numNavClicks, OperationAverageType.ConfigureNumNavButtonClicks, true, ConfiguratorTypes.Standard, true, selectedBrandID);
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numAnswerKeyStrokes, OperationAverageType.ConfigureNumAnswerKeystrokes, true, ConfiguratorTypes.Standard, true, selectedBrandID);
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numNavKeyStrokes, OperationAverageType.ConfigureNumNavButtonKeystrokes, true, ConfiguratorTypes.Standard, true, selectedBrandID);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numAnswerClicks, OperationAverageType.ConfigureNumAnswerClicks, true, ConfiguratorTypes.WindowAndDoor, true, selectedBrandID);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numNavClicks, OperationAverageType.ConfigureNumNavButtonClicks, true, ConfiguratorTypes.WindowAndDoor, true, selectedBrandID);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numAnswerKeyStrokes, OperationAverageType.ConfigureNumAnswerKeystrokes, true, ConfiguratorTypes.WindowAndDoor, true, selectedBrandID);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numNavKeyStrokes, OperationAverageType.ConfigureNumNavButtonKeystrokes, true, ConfiguratorTypes.WindowAndDoor, true, selectedBrandID);
             }
 
             if (completedInitialConfigurationMethod == InitialConfigurationMethods.GuidedANCProductSelection || completedInitialConfigurationMethod == InitialConfigurationMethods.PickedNomenclature)
             {
                 if (pickingNomenclature)
                 {
-                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.GuidedProductSelectionFindMenu, true, ConfiguratorTypes.None, 1, true);
+                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.GuidedProductSelectionFindMenu, true, ConfiguratorTypes.NoConfigurator, 1, true);
                     pickingNomenclature = false;
                     featureSearch = false;
                 }
             }
             if (usedGuidedProductSelection)
             {
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.GPSUseVIMProductionSelection, true, ConfiguratorTypes.None, 1, true);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.GPSUseVIMProductionSelection, true, ConfiguratorTypes.NoConfigurator, 1, true);
                 usedGuidedProductSelection = false;
             }
             if (useMyFavoriteToConfigureLine)
             {
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.MyFavoritesUse, true, ConfiguratorTypes.None, 1, true);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.MyFavoritesUse, true, ConfiguratorTypes.NoConfigurator, 1, true);
                 useMyFavoriteToConfigureLine = false;
             }
 

@@ -642,13 +642,13 @@ namespace WeltaRia.BusinessLogic
 					if (appConfig.UsePKGeneratedLineID && li.IsPKGenerated)
 					{
 						matchFound = li.PKGeneratedLineID == li2.PKGeneratedLineID &&
-									 li.Canceled == CanceledStatus.NotCanceled &&
+									 li.Canceled == CanceledStatus.False &&
 									 !oAlreadyUsed.Contains(li) && !oAlreadyCompared.Contains(li2);
 					}
 					else
 					{
 						matchFound = li.UnitType == li2.UnitType &&
-									 li.Canceled == CanceledStatus.NotCanceled &&
+									 li.Canceled == CanceledStatus.False &&
 									 !oAlreadyUsed.Contains(li) && !oAlreadyCompared.Contains(li2);
 					}
 

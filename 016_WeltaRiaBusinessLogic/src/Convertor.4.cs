@@ -103,7 +103,7 @@ namespace WeltaRia.BusinessLogic
                         clsLineItem oCancelledLI = oStkCancelledLIs.Pop();
                         if ((oCancelledLI.POLineItem.IntegrationStatus2 || oCancelledLI.POLineItem.BookDate > DateTime.MinValue))
                         {
-                            oCancelledLI.Canceled = CanceledStatus.Canceled;
+                            oCancelledLI.Canceled = CanceledStatus.True;
                             foreach (clsLineItem oLI3 in oCancelledLI.LineItems)
                                 oStkCancelledLIs.Push(oLI3);
                         }

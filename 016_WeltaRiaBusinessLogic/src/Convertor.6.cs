@@ -276,7 +276,7 @@ namespace WeltaRia.BusinessLogic
                             var currentTime = DateTime.Now;
                             mullWindowGroup.CommonDLL.GenerateDescriptions();
                             if (m_oConfigApp != null && m_oConfigApp.RecordPerformanceData && AddPerformanceDataStatic.AddPerformanceDataObject != null)
-                                AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(currentTime, DateTime.Now, TimedInfoOperation.GenerateDescriptions, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.Windows, Windowset.GetIdentifierForWindowSetList(oWG.WindowSets), m_oConfigApp.ConfiguratorSessionID, this.m_bForCombinedProductSelectionAndDEC, mullWindowGroup.DataAccess.CurrentBrandID);
+                                AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(currentTime, DateTime.Now, TimedInfoOperation.GenerateDescriptions, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor, Windowset.GetIdentifierForWindowSetList(oWG.WindowSets), m_oConfigApp.ConfiguratorSessionID, this.m_bForCombinedProductSelectionAndDEC, mullWindowGroup.DataAccess.CurrentBrandID);
 
                         }
                         catch (Exception ex)
@@ -533,7 +533,7 @@ namespace WeltaRia.BusinessLogic
             oLI.LineLevel = 0;
             oLI.LineItemID = oWG.ID;
             oLI.ConfiguratorID = ConfiguratorID;
-            oLI.ConfiguratorType = ZALDETIA.CommonLibrary.ConfiguratorTypes.Windows;
+            oLI.ConfiguratorType = ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor;
             if (!minimalStepsForBOMGeneration)
             {
                 oLI.RoughOpeningHeight = (Single)oWG.ROHeight; // Unit measures as inches so this is okay.

@@ -222,20 +222,20 @@ namespace ZALDETIA.AdvancedSearch
 							// Aggregate for "Manufacturable"
 							if (intData == (int)QuoteStatus.QuoteStatusManufacturable)
 							{
-								sSearchClause = oSearchField.Table + "." + oSearchField.FieldName + " = " + ((int)QuoteStatus.QuoteStatusOrdered).ToString() ;
+								sSearchClause = oSearchField.Table + "." + oSearchField.FieldName + " = " + ((int)QuoteStatus.Ordered).ToString() ;
 								sSearchClause = sSearchClause + " AND " + oSearchField.Table + ".ManufacturingStatus = " + ((int)ManufacturingStatus.SpecialInstructions).ToString() ;
 							}
 							// Aggregate for "In Process"
 							else if (intData == (int)QuoteStatus.QuoteStatusInProcess)
 							{
-								sSearchClause = oSearchField.Table + "." + oSearchField.FieldName + " = " + ((int)QuoteStatus.QuoteStatusOrdered).ToString() ;
+								sSearchClause = oSearchField.Table + "." + oSearchField.FieldName + " = " + ((int)QuoteStatus.Ordered).ToString() ;
 								sSearchClause = sSearchClause + " AND " + oSearchField.Table + ".ManufacturingStatus = " + ((int)ManufacturingStatus.PartiallyComplete).ToString() ;
 							}
 							// Aggregate for "PartiallyComplete"
 							else if (intData == (int)QuoteStatus.QuoteStatusPartiallyComplete)
 							{
 								sSearchClause = " ((" + sNormalStatus + ")" ;
-								sSearchClause = sSearchClause + " OR (" + oSearchField.Table + "." + oSearchField.FieldName + " = " + ((int)QuoteStatus.QuoteStatusOrdered).ToString() ;
+								sSearchClause = sSearchClause + " OR (" + oSearchField.Table + "." + oSearchField.FieldName + " = " + ((int)QuoteStatus.Ordered).ToString() ;
 								sSearchClause = sSearchClause + " AND " + oSearchField.Table + ".ManufacturingStatus = " + ((int)ManufacturingStatus.Complete).ToString() + ")) " ;
 							}
 							// No complicated processing - use normal status.
@@ -247,9 +247,9 @@ namespace ZALDETIA.AdvancedSearch
 						else if (oSearchField.EnumType == typeof(ZALDETIA.CommonLibrary.Quotation.QuoteStatus)
 							&& m_oAppObject.User.ValidateSecurity("OrderStartWorkflow"))
 						{
-							if (intData == (int)QuoteStatus.QuoteStatusOrdered)
+							if (intData == (int)QuoteStatus.Ordered)
 							{
-								sSearchClause = "("  + oSearchField.Table + "." + oSearchField.FieldName + " = " + ((int)QuoteStatus.QuoteStatusOrdered).ToString() ;
+								sSearchClause = "("  + oSearchField.Table + "." + oSearchField.FieldName + " = " + ((int)QuoteStatus.Ordered).ToString() ;
 								sSearchClause += " OR " + oSearchField.Table + ".WorkflowQueueStatus > 0) " ;
 
 							}

@@ -232,7 +232,7 @@ namespace ZALDETIA.AdvancedSearch
                         // whatever its stored status, unless it is already ordered. Only after
                         // that does the manufacturing status turn an in-progress quote into
                         // Production (Released) or Partial (WOStart).
-                        if (oResult.WorkflowQueueStatus > 0 && UserSecurityParser.ValidateSecurity(m_sUserSecurity, "OrderStartWorkflow") && oResult.Status != ZALDETIA.CommonLibrary.Quotation.QuoteStatus.bQSOrdered)
+                        if (oResult.WorkflowQueueStatus > 0 && UserSecurityParser.ValidateSecurity(m_sUserSecurity, "OrderStartWorkflow") && oResult.Status != ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Ordered)
                         {
                             fields.Add(new Field("Status", ZALDETIA.CommonLibrary.Quotation.QuoteStatus.bQSInProgress.ToString()));
                         }
@@ -244,7 +244,7 @@ namespace ZALDETIA.AdvancedSearch
                         }
                         else if (oResult.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.bQSInProgress && oResult.ManufacturingStatus == ZALDETIA.CommonLibrary.Scheduling.ScheduledStatus.Released)
                         {
-                            fields.Add(new Field("Status", ZALDETIA.CommonLibrary.Quotation.QuoteStatus.bQSProduction.ToString()));
+                            fields.Add(new Field("Status", ZALDETIA.CommonLibrary.Quotation.QuoteStatus.InProduction.ToString()));
                         }
                         else if (oResult.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.bQSInProgress && oResult.ManufacturingStatus == ZALDETIA.CommonLibrary.Scheduling.ScheduledStatus.WOStart)
                         {

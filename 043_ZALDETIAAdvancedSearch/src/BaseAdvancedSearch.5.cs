@@ -166,7 +166,7 @@ namespace ZALDETIA.AdvancedSearch
 								iManufacturingStatus = 
 									(iStatus == (int)QuoteStatus.Queued ? 
 									(int)OrderStatus.InQueue:(int)OrderStatus.InProduction);
-								iStatus = (int)QuoteStatus.Order;
+								iStatus = (int)QuoteStatus.Ordered;
 							}
 							else
 							{
@@ -174,7 +174,7 @@ namespace ZALDETIA.AdvancedSearch
 								// takes the workflow-queue restriction further down instead of the
 								// aggregate-status handling. The break leaves iManufacturingStatus
 								// at -1.
-								if(iStatus == (int)QuoteStatus.Order || iStatus == (int)QuoteStatus.Quote)
+								if(iStatus == (int)QuoteStatus.Ordered || iStatus == (int)QuoteStatus.Quote)
 								{
 									if(User.UserSecurityParser.ValidateSecurity(m_sUserSecurity, "OrderStartWorkflow"))
 									{
@@ -635,7 +635,7 @@ namespace ZALDETIA.AdvancedSearch
 					// Another restriction is applied - only pending workflow
 					//  queue orders are filtered from the filtered search.
 					//
-					if(iStatus == (int)QuoteStatus.Order && status != (int)QuoteStatus.Order &&
+					if(iStatus == (int)QuoteStatus.Ordered && status != (int)QuoteStatus.Ordered &&
 						workflowQueueStatus == (int)QueuedOrderStatus.None)
 					{
 						return false;

@@ -222,7 +222,7 @@ namespace ZALDETIA.QuoteManagement
 					// Order
 					if (AddPerformanceDataStatic.AddPerformanceDataObject != null)
 					{
-						AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(dNow, DateTime.Now, TimedInfoOperation.OrderConfigsInQuote, false, ConfiguratorTypes.undefined, false);
+						AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(dNow, DateTime.Now, TimedInfoOperation.OrderConfigsInQuote, false, ConfiguratorTypes.NoConfigurator, false);
 					}
 
 					// Interpret the resulting message.

@@ -625,7 +625,7 @@ namespace WeltaRia
             }
 
             ConfiguratorStruct tabConfiguratorStruct = m_oAppObject.LocalDataAccess.GetNewestVersion(
-                m_oAppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.Paradigm));
+                m_oAppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor));
 
             clsLineItemMaster tabLineItemMaster = new clsLineItemMaster();
 

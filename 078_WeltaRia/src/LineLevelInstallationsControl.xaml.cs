@@ -946,7 +946,7 @@ namespace WeltaRia
 
             if (li.HasDirtyInstallationCharges())
             {
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.InstallationCharge, true, ConfiguratorTypes.Unknown,
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.InstallationCharge, true, ConfiguratorTypes.ErrorCode,
                                                                                                          null, false, string.Empty, lim.BrandID);
             }
         }
@@ -1070,7 +1070,7 @@ namespace WeltaRia
 
             if (performanceLog && AddPerformanceDataStatic.AddPerformanceDataObject != null)
             {
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.InstallationCharge, true, ConfiguratorTypes.Unknown,
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.InstallationCharge, true, ConfiguratorTypes.ErrorCode,
                                                                                                          null, false, string.Empty, lim.BrandID);
             }
 

@@ -34,7 +34,7 @@ namespace WeltaRia
             // Editing is allowed only when the application is enabled, the quote is not canceled
             // and the control is not read-only. New Line and Preferences depend on this flag
             // alone.
-            bool quoteNotReadOnly = (!applicationDisabled && m_oQuote.Cancled != Quotation.CanceledStatus.Canceled && !ReadOnly);
+            bool quoteNotReadOnly = (!applicationDisabled && m_oQuote.Cancled != Quotation.CanceledStatus.True && !ReadOnly);
 
             this.tsbtnNewLine.Enabled = quoteNotReadOnly;
             this.tsbtnPreferences.Enabled = quoteNotReadOnly;
@@ -131,9 +131,9 @@ namespace WeltaRia
             this.tsbtnServiceQuote.Visible = (m_oQuote.ChildType == Quotation.ChildQuoteTypes.ServiceQuote
                 && m_oQuote.ServiceType != Quotation.ServiceTypes.RetailService);
 
-            // This keeps its Cant default unless quote view computes it for a selected line. So in
+            // This keeps its CannotBeCanceled default unless quote view computes it for a selected line. So in
             // PO view, or with nothing selected, the plain Cancel button ends up disabled.
-            CanLineBeCanceled howCanced = CanLineBeCanceled.Cant;
+            CanLineBeCanceled howCanced = CanLineBeCanceled.CannotBeCanceled;
 
             this.tsbnFavoriteProduct.Visible = this.AppObject.AppConfig.EnableMyFavorites;
             // The label and tooltip are format strings; {0} is the configured singular name for
@@ -281,7 +281,7 @@ namespace WeltaRia
 					// manufacturer with the install-lines right) get Edit only.
 					if (this.ReadOnly
 					    || (null != liSelected
-					        && (Quotation.CanceledStatus.Canceled == liSelected.Canceled || liSelected.Deleted)))
+					        && (Quotation.CanceledStatus.True == liSelected.Canceled || liSelected.Deleted)))
                     {
                         if (liSelected != null
                             && (liSelected.ConfiguratorType == ConfiguratorTypes.SpecialOrder
@@ -298,7 +298,7 @@ namespace WeltaRia
                             // for user-optional install lines.
                             tsbtnCAD.Enabled = true;	//	Allow Manufacturer to view CAD Results
 
-                            if (limSelectedContainer.ReturnLIM == ReturnLIMTypes.NotReturn && !limSelectedContainer.ContractAdjustment)
+                            if (limSelectedContainer.ReturnLIM == ReturnLIMTypes.None && !limSelectedContainer.ContractAdjustment)
                             {
                                 if (liSelected == null || (liSelected.Installable != Quotation.Installable.UserOptional))
                                 {
@@ -313,7 +313,7 @@ namespace WeltaRia
                     }
                     else if (limSelectedContainer.IsDealerVendorLine
                              && m_oQuote.ChildType != Quotation.ChildQuoteTypes.ServiceOrder
-                             && limSelectedContainer.ReturnLIM == ReturnLIMTypes.NotReturn
+                             && limSelectedContainer.ReturnLIM == ReturnLIMTypes.None
                              && !limSelectedContainer.ContractAdjustment)
                     {
                         if (liSelected == null || ((liSelected.Installable != Quotation.Installable.UserOptional) && (liSelected.ConfiguratorType != ConfiguratorTypes.SpecialOrder)))
@@ -339,7 +339,7 @@ namespace WeltaRia
                         // Ordinary lines. Insert and Warranty are offered only when the line is
                         // not a return or contract adjustment; Warranty also needs a selected line
                         // with at least one warranty.
-                        if (limSelectedContainer.ReturnLIM == ReturnLIMTypes.NotReturn
+                        if (limSelectedContainer.ReturnLIM == ReturnLIMTypes.None
                             && !limSelectedContainer.ContractAdjustment)
                         {
                             if (liSelected == null
@@ -421,7 +421,7 @@ namespace WeltaRia
                     {
                         if (limSelectedContainer != null)
                         {
-                            if (limSelectedContainer.ReturnLIM == ReturnLIMTypes.NotReturn)
+                            if (limSelectedContainer.ReturnLIM == ReturnLIMTypes.None)
                             {
                                 tsbtnInsertLine.Enabled = this.bResetNumberAfterDelete;
                             }
@@ -433,10 +433,10 @@ namespace WeltaRia
                     }
                 }
 
-                // Favorites apply only to Normal configurator lines, checked on the master's first
+                // Favorites apply only to window and door configurator lines, checked on the master's first
                 // line or on the selected line.
-                if (limSelectedContainer != null && limSelectedContainer.LineItems.Count > 0 && ((clsLineItem)limSelectedContainer.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Normal
-                    || liSelected != null && liSelected.ConfiguratorType == ConfiguratorTypes.Normal)
+                if (limSelectedContainer != null && limSelectedContainer.LineItems.Count > 0 && ((clsLineItem)limSelectedContainer.LineItems[0]).ConfiguratorType == ConfiguratorTypes.WindowAndDoor
+                    || liSelected != null && liSelected.ConfiguratorType == ConfiguratorTypes.WindowAndDoor)
                 {
                     tsbnFavoriteProduct.Enabled = this.AppObject.AppConfig.EnableMyFavorites;
                 }
@@ -517,7 +517,7 @@ namespace WeltaRia
                         // before that date, or the right to change after it.
                         if (!canEditThroughSAWForWebProduct
                             && (liSelected.Quantity == 0)
-                            && (liSelected.Canceled == Quotation.CanceledStatus.NotCanceled)
+                            && (liSelected.Canceled == Quotation.CanceledStatus.False)
                             && ((liSelected.LastRevisionDate == DateTime.MinValue) || (DateTime.Today <= liSelected.LastRevisionDate) || this.userObject.ValidateSecurity("CanChangeOrderAfterLRD")))
                         {
                             this.tsbtnEditLine.Enabled = true;
@@ -564,7 +564,7 @@ namespace WeltaRia
             this.tsbtnCustomerCancel.Enabled = true;
 
             //Handle Quote Canceled, everything is disabled
-            if (m_oQuote.Cancled == Quotation.CanceledStatus.Canceled)
+            if (m_oQuote.Cancled == Quotation.CanceledStatus.True)
             {
                 tsbtnCancelLine.Enabled = false;
                 tsbtnCustomerCancel.Enabled = false;
@@ -577,7 +577,7 @@ namespace WeltaRia
                     tsbtnCustomerCancel.Enabled = false;
                     switch (howCanced)
                     {
-                        case CanLineBeCanceled.Cant:
+                        case CanLineBeCanceled.CannotBeCanceled:
                         case CanLineBeCanceled.Error:
                             tsbtnCancelLine.Enabled = false;
                             break;
@@ -599,7 +599,7 @@ namespace WeltaRia
                                 this.tsbtnInsertLine.Enabled = true;
                             }
                             break;
-                        case CanLineBeCanceled.CantUncancel:
+                        case CanLineBeCanceled.CannotBeUnCanceled:
                             tsbtnCancelLine.Text = CenterpointQuoteControlsResources.Strings.Uncancel;
                             tsbtnCancelLine.ToolTipText = CenterpointQuoteControlsResources.Strings.UncancelToolTip;
                             // The button keeps the Uncancel label while disabled, so the user can
@@ -648,7 +648,7 @@ namespace WeltaRia
                             }
                         }
                         else
-                            if (howCanced != CanLineBeCanceled.Can)
+                            if (howCanced != CanLineBeCanceled.CanBeCanceled)
                         { //Can customer cancel with Redline Fee
                             tsbtnCancelLine.Enabled = false;
                             tsbtnCustomerCancel.Enabled = false;

@@ -494,12 +494,12 @@ namespace WeltaRia
 			else if(e.ClickedItem.Equals(tsbtnCancelLine))
 			{
 				oLIM = FindSelectedLIM();	
-				CanceledStatus eCancelStatus = CanceledStatus.Canceled;
+				CanceledStatus eCancelStatus = CanceledStatus.True;
 				// A line that is fully cancelled but not by the customer is uncancelled on this
 				// press; otherwise it is cancelled.
 				if (oLIM.AllLinesCanceled && !oLIM.AllLinesVendorIndependentCanceled)
 				{
-					eCancelStatus = CanceledStatus.Uncanceled;
+					eCancelStatus = CanceledStatus.False;
 				}
 				if (SetLineCancelledStatus(oLIM, eCancelStatus, false, false, fCustomerDiscount))
 				{
@@ -511,11 +511,11 @@ namespace WeltaRia
 			else if (e.ClickedItem.Equals(tsbtnCustomerCancel))
 			{
 				oLIM = FindSelectedLIM();
-				CanceledStatus eCancelStatus = CanceledStatus.Canceled;
+				CanceledStatus eCancelStatus = CanceledStatus.True;
 				// The customer-cancel button toggles on the vendor-independent cancel flag only.
 				if (oLIM.AllLinesVendorIndependentCanceled)
 				{
-					eCancelStatus = CanceledStatus.Uncanceled;
+					eCancelStatus = CanceledStatus.False;
 				}
 				if (SetLineCancelledStatus(oLIM, eCancelStatus, false, true, fCustomerDiscount))
 				{
@@ -801,7 +801,7 @@ namespace WeltaRia
 				}
 
 				// Orders are read-only for held items unless the quote is being reordered.
-				bool bReadOnly = this.ReadOnly || (m_oQuote.Status == CommonLibrary.Quotation.QuoteStatus.Order && !bReOrderQuote);
+				bool bReadOnly = this.ReadOnly || (m_oQuote.Status == CommonLibrary.Quotation.QuoteStatus.Ordered && !bReOrderQuote);
 				FormLineItemHeldItems heldItemsForm = new FormLineItemHeldItems(m_oQuote, eHeldItemDeliveryMethod, AppObject, bReadOnly);
 				if (heldItemsForm.ShowDialog() == DialogResult.OK)
 				{

@@ -58,10 +58,10 @@ namespace WeltaRia
         }
 
         private void LineItemContainer_LineItemRightClick(clsLineItemMaster lineItemMaster, clsLineItem lineItem) {
-            // Save as Favorite is offered only for Standard configurator lines: either the
+            // Save as Favorite is offered only for window and door configurator lines: either the
             // master's first line item, or the clicked line item itself.
-            if (((lineItemMaster != null && lineItemMaster.LineItems.Count > 0 && ((clsLineItem)lineItemMaster.LineItems[0]).ConfiguratorType == CommonLibrary.ConfiguratorTypes.Standard) ||
-                (lineItem != null && lineItem.ConfiguratorType == CommonLibrary.ConfiguratorTypes.Standard)) &&
+            if (((lineItemMaster != null && lineItemMaster.LineItems.Count > 0 && ((clsLineItem)lineItemMaster.LineItems[0]).ConfiguratorType == CommonLibrary.ConfiguratorTypes.WindowAndDoor) ||
+                (lineItem != null && lineItem.ConfiguratorType == CommonLibrary.ConfiguratorTypes.WindowAndDoor)) &&
                 AppConfig.EnableMyFavorites) {
                 this.ContextMenuStrip = contextMenuStripFavorite; //For the Save as Favorite right-click feature
                 contextMenuStripFavorite.Items[0].Text = string.Format(Strings.SaveAsFavorite, AppConfig.MyFavoritesNameSingular);
@@ -195,7 +195,7 @@ namespace WeltaRia
             bool boolRet = false;
             switch (type) {
                 case CommonLibrary.ConfiguratorTypes.HomeAccessories:
-                case CommonLibrary.ConfiguratorTypes.Standard:
+                case CommonLibrary.ConfiguratorTypes.WindowAndDoor:
                 case CommonLibrary.ConfiguratorTypes.VendorPrice:
                 case CommonLibrary.ConfiguratorTypes.Stock:
                 case CommonLibrary.ConfiguratorTypes.SpecialOrder:

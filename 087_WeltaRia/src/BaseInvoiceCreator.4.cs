@@ -199,8 +199,8 @@ namespace WeltaRia
 
             // Configured products take their unit of measure from the first extra field,
             // upper-cased. This assumes ExtraFields is not null and has at least one entry
-            // whenever ConfiguratorType is not None.
-            if (oLI.ConfiguratorType == CommonLibrary.ConfiguratorTypes.None)
+            // whenever ConfiguratorType is not NoConfigurator.
+            if (oLI.ConfiguratorType == CommonLibrary.ConfiguratorTypes.NoConfigurator)
             {
                 UOM = "EA";
             }

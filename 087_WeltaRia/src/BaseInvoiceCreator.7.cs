@@ -75,7 +75,7 @@ namespace WeltaRia
 		{
 			// A canceled or deleted line item is skipped together with all its children, since the
 			// recursion below is never reached.
-			if (lineItem.Canceled == CanceledStatus.Yes || lineItem.Deleted)
+			if (lineItem.Canceled == CanceledStatus.True || lineItem.Deleted)
 			{
 				return;
 			}

@@ -629,7 +629,7 @@ namespace WeltaRia
                 return false;
 
             // Allow Reports to exclude canceled lines
-            if (LI.Canceled == CanceledStatus.YesLine)
+            if (LI.Canceled == CanceledStatus.True)
             {
                 // A canceled line is printed when the report asks for canceled lines, or when
                 // there is app config and it does not exclude them. With no app config and no
@@ -652,14 +652,14 @@ namespace WeltaRia
                     return true;
                 // Lines from the add-to-order configurator print at zero quantity. The canceled
                 // test here is always true, since canceled lines already returned above.
-                if (LI.ConfiguratorType == ConfiguratorTypes.AddToOrderConfigurator && LI.Canceled != CanceledStatus.YesLine)
+                if (LI.ConfiguratorType == ConfiguratorTypes.AddToOrderConfigurator && LI.Canceled != CanceledStatus.True)
                     return true;
                 // A zero-quantity unit or final site line prints only once its purchase order line
                 // has a book date and the line is not deleted.
                 if (LI.POLineItem != null && LI.POLineItem.BookDate > DateTime.MinValue)
                 {
                     if (LI.ConfiguratorType == ConfiguratorTypes.UnitConfigurator || LI.ConfiguratorType == ConfiguratorTypes.FinalSite)
-                        if (LI.Canceled != CanceledStatus.YesLine && LI.Deleted == false)
+                        if (LI.Canceled != CanceledStatus.True && LI.Deleted == false)
                             return true;
                 }
                 // They've disabled any +- 0 QTY line items.  Skip.

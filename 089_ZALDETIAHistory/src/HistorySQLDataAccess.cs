@@ -651,7 +651,7 @@ namespace ZALDETIA.History
 					{
 						while (myReader.Read())
 						{
-							HistoryEntryLineItem he = new HistoryEntryLineItem(LineItemHistoryTypes.Standard);
+							HistoryEntryLineItem he = new HistoryEntryLineItem(LineItemHistoryTypes.LineItem);
 							he.EntryDate = (DateTime)myReader["EntryDate"];
 							he.HistoryAction = (HistoryAction)((int)myReader["HistoryAction"]);
 							he.ID = (Guid)myReader["ID"];
@@ -818,7 +818,7 @@ namespace ZALDETIA.History
 
 		private HistoryEntryLineItem FillLineItemHistoryFromDB(SqlDataReader myReader)
 		{
-			HistoryEntryLineItem he = new HistoryEntryLineItem(LineItemHistoryTypes.Standard);
+			HistoryEntryLineItem he = new HistoryEntryLineItem(LineItemHistoryTypes.LineItem);
 			he.ID = (Guid)myReader["ID"];
 			he.EntryDate = (DateTime)myReader["EntryDate"];
 			he.HistoryAction = (HistoryAction)((int)myReader["HistoryAction"]);

@@ -93,7 +93,7 @@ namespace ZALDETIA.History
         /// </summary>
         public void CreateLineItemHistoryXML(LineItemMasterHistory limHistory, LineItemHistory liHistory, clsLineItem li, SqlConnection conn, SqlTransaction trans)
         {
-            liHistory.Canceled = li.Canceled == CanceledStatus.CancelTrue;
+            liHistory.Canceled = li.Canceled == CanceledStatus.True;
             
             CreateLineItemManufacturerPricingHistory    (liHistory.History, li);
             CreateLineItemGeneralHistory                (liHistory.History, li, conn, trans);
@@ -443,7 +443,7 @@ namespace ZALDETIA.History
         }
 
         /// <summary>
-        /// This marks the entry as CopyLine and returns true when the original line belongs to a
+        /// This marks the entry as Copy and returns true when the original line belongs to a
         /// different quote than quoteID. A copy within the same quote changes nothing and returns
         /// false. If the source quote has no number, the note uses the configured retail-quote name
         /// instead. That call reads m_oAppConfig without a null check.
@@ -455,7 +455,7 @@ namespace ZALDETIA.History
             Guid originalQuoteID = originalLineItemID == Guid.Empty ? Guid.Empty : SharedSQLDataAccess.GetQuoteID(originalLineItemID, conn, trans);
             if (originalQuoteID != quoteID)
             {
-                historyItem.HistoryAction = HistoryAction.CopyLine;
+                historyItem.HistoryAction = HistoryAction.Copy;
                 string quoteNumber = SharedSQLDataAccess.GetQuoteNumber(originalQuoteID, conn, trans);
                 if (!string.IsNullOrEmpty(quoteNumber))
                 {
@@ -898,7 +898,7 @@ namespace ZALDETIA.History
 
         /// <summary>
         /// An empty or null old XML means there is no previous snapshot. That makes the quote
-        /// Create or CopyLine instead of Modify, and no field details are produced.
+        /// Add or Copy instead of Edit, and no field details are produced.
         /// </summary>
         public HistoryEntry GenerateQuoteHistory(clsQuotation newQuote, QuoteHistory newQuoteHistory, string oldQuoteHistoryXML, HistoryAction? overrideHistoryAction, SqlConnection conn, SqlTransaction trans)
         {
@@ -913,9 +913,9 @@ namespace ZALDETIA.History
         }
 
         /// <summary>
-        /// The action is chosen in this order: override, then FULLY_DELETED gives Delete, then an
-        /// old snapshot gives Modify, then a non-alternate quote with a source quote gives
-        /// CopyLine, and otherwise Create. Sequence is set to 1 on every path except Delete.
+        /// The action is chosen in this order: override, then Deleted gives Delete, then an
+        /// old snapshot gives Edit, then a non-alternate quote with a source quote gives
+        /// Copy, and otherwise Add. Sequence is set to 1 on every path except Delete.
         /// </summary>
         public HistoryEntry GenerateQuoteHistory(clsQuotation newQuote, QuoteHistory newQuoteHistory, QuoteHistory oldQuoteHistory, HistoryAction? overrideHistoryAction, SqlConnection conn, SqlTransaction trans)
         {
@@ -928,7 +928,7 @@ namespace ZALDETIA.History
                 he.HistoryAction = (HistoryAction)overrideHistoryAction;
                 he.Sequence = 1;
             }
-            else if(newQuote.Status == QuoteStatus.FULLY_DELETED)
+            else if(newQuote.Status == QuoteStatus.Deleted)
             {
                 he.HistoryAction = HistoryAction.Delete;
             }
@@ -936,18 +936,18 @@ namespace ZALDETIA.History
             {
                 if (oldQuoteHistory != null)
                 {
-                    he.HistoryAction = HistoryAction.Modify;
+                    he.HistoryAction = HistoryAction.Edit;
                 }
                 else
                 {
-                    // Alternate quotes also carry a source quote but are recorded as Create, not
+                    // Alternate quotes also carry a source quote but are recorded as Add, not
                     // as copies.
                     if (newQuote.SourceQuoteID != Guid.Empty 
                         && !newQuote.IsAlternateQuote)
                     {
                         string quoteNumber = SharedSQLDataAccess.GetQuoteNumber(newQuote.SourceQuoteID, conn, trans);
 
-                        he.HistoryAction = HistoryAction.CopyLine;
+                        he.HistoryAction = HistoryAction.Copy;
                         if (!string.IsNullOrEmpty(quoteNumber))
                         {
                             he.Note = string.Format(Strings.QuoteCopiedFrom, quoteNumber);
@@ -959,7 +959,7 @@ namespace ZALDETIA.History
                     }
                     else
                     {
-                        he.HistoryAction = HistoryAction.Create;
+                        he.HistoryAction = HistoryAction.Add;
                     }
                 }
                 he.Sequence = 1;
@@ -1131,11 +1131,11 @@ namespace ZALDETIA.History
         }
         /// <summary>
         /// The hash codes and the old snapshot decide the action, checked in this order. If the
-        /// hash without line numbers differs, the content changed, so the action is Modify. If only
+        /// hash without line numbers differs, the content changed, so the action is Edit. If only
         /// the hash with line numbers differs, the lines were just renumbered, so the action is
-        /// Resequence. If the old snapshot had lines not all canceled and now all are canceled, the
-        /// action becomes CancelLines and replaces either of the others. With no hash and no
-        /// transition, the action stays Create. An override action skips all of these checks.
+        /// ReNumber. If the old snapshot had lines not all canceled and now all are canceled, the
+        /// action becomes Canceled and replaces either of the others. With no hash and no
+        /// transition, the action stays Add. An override action skips all of these checks.
         /// </summary>
         public HistoryEntryList GenerateLineItemMasterHistory(Guid quoteID, Guid parentID, clsLineItemMaster lim, LineItemMasterHistory newLIMHistory, string oldLIMHistory, LineItemMasterHashCode hc, string oldAttributeXML, string newAttributeXML, HistoryAction? overrideHistoryAction, SqlConnection conn, SqlTransaction trans)
         {
@@ -1150,7 +1150,7 @@ namespace ZALDETIA.History
         public HistoryEntryList GenerateLineItemMasterHistory(Guid quoteID, Guid parentID, clsLineItemMaster lim, LineItemMasterHistory newLIMHistory, LineItemMasterHistory oldLIMHistory, LineItemMasterHashCode hc, string oldAttributeXML, string newAttributeXML, HistoryAction? overrideHistoryAction, SqlConnection conn, SqlTransaction trans)
         {
             HistoryEntryList    hel = new HistoryEntryList();
-            HistoryAction hAction = HistoryAction.Create;
+            HistoryAction hAction = HistoryAction.Add;
 
             if (overrideHistoryAction != null)
             {
@@ -1162,23 +1162,23 @@ namespace ZALDETIA.History
                 if (hc != null)
                 {
                     // Compare the content hash first. A renumbering alone must not be reported as
-                    // a modification, so Resequence is reachable only when the content hash still
+                    // a modification, so ReNumber is reachable only when the content hash still
                     // matches.
                     if (hc.HashCodeNoLineItemNumbers != lim.HashCodeNoLineNumbers)
                     {
-                        hAction = HistoryAction.Modify;
+                        hAction = HistoryAction.Edit;
                     }
                     else if (hc.HashCodeLineNumbers != lim.HashCodeLineItemNumbers)
                     {
-                        hAction = HistoryAction.Resequence;
+                        hAction = HistoryAction.ReNumber;
                     }
                 }
                 // This runs after the hash checks on purpose, so a cancel transition wins over
-                // Modify or Resequence. It fires only on the change from not-all-canceled to
+                // Edit or ReNumber. It fires only on the change from not-all-canceled to
                 // all-canceled. Lines that were already canceled do not produce it again.
                 if (oldLIMHistory != null && !oldLIMHistory.AllLinesCanceled && lim.AllLinesCanceled)
                 {
-                    hAction = HistoryAction.CancelLines;
+                    hAction = HistoryAction.Canceled;
                 }
             }
 
@@ -1199,7 +1199,7 @@ namespace ZALDETIA.History
             }
             
             // The master entry is added before its lines, so the list always starts with the
-            // LI_MASTER entry, followed by line entries in the order of lim.LineItems.
+            // LineItemMaster entry, followed by line entries in the order of lim.LineItems.
             hel.AddRange(GenerateLineItemMasterHistory(hAction, parentID, quoteID, lim, newLIMHistory, oldLIMHistory, true, oldAttributeXML, newAttributeXML, conn, trans));
             foreach (clsLineItem li in lim.LineItems)
             {
@@ -1222,7 +1222,7 @@ namespace ZALDETIA.History
         }
 
         /// <summary>
-        /// This builds the single LI_MASTER entry. Delete entries carry only identity and numbers.
+        /// This builds the single LineItemMaster entry. Delete entries carry only identity and numbers.
         /// Otherwise, if there is no old snapshot, the master is new and may get a copy note. If
         /// both snapshots exist, field and unit-configuration differences plus any number change
         /// are attached. If neither exists, the action becomes NONE.
@@ -1230,7 +1230,7 @@ namespace ZALDETIA.History
         private HistoryEntryList GenerateLineItemMasterHistory(HistoryAction action, Guid parentID, Guid quoteID, clsLineItemMaster lim, LineItemMasterHistory newLIMHistory, LineItemMasterHistory oldLIMHistory, bool processChildren, string oldAttributeXML, string newAttributeXML, SqlConnection conn, SqlTransaction trans)
         {
             HistoryEntryList    hel = new HistoryEntryList();
-            HistoryEntryLineItem he = new HistoryEntryLineItem(LineItemHistoryTypes.LI_MASTER);
+            HistoryEntryLineItem he = new HistoryEntryLineItem(LineItemHistoryTypes.LineItemMaster);
 
             he.ID                     = Guid.NewGuid ();
             he.HistoryAction          = action;
@@ -1310,7 +1310,7 @@ namespace ZALDETIA.History
 
             if (li.Number >= 0 || (m_oAppConfig != null && m_oAppConfig.GenerateLineItemHistoryForNumbersLessThanZero))
             {
-                HistoryEntryLineItem    he = new HistoryEntryLineItem(LineItemHistoryTypes.LI);
+                HistoryEntryLineItem    he = new HistoryEntryLineItem(LineItemHistoryTypes.LineItem);
 
                 he.ID                     = Guid.NewGuid ();
                 he.HistoryAction          = action;
@@ -1344,12 +1344,12 @@ namespace ZALDETIA.History
                             if (oldLIHistory != null)
                             {
                                 he.OldMinorNumber = oldLIHistory.LineNumber;
-                                // Only the change from not canceled to CancelTrue turns this
-                                // line's entry into CancelLines. A line that was already canceled
+                                // Only the change from not canceled to True turns this
+                                // line's entry into Canceled. A line that was already canceled
                                 // keeps the action passed in.
-                                if (!oldLIHistory.Canceled && li.Canceled == CanceledStatus.CancelTrue)
+                                if (!oldLIHistory.Canceled && li.Canceled == CanceledStatus.True)
                                 {
-                                    he.HistoryAction = HistoryAction.CancelLines;
+                                    he.HistoryAction = HistoryAction.Canceled;
                                 }
                             }
                             else
@@ -1377,12 +1377,12 @@ namespace ZALDETIA.History
                             newLIHistory = newLIMHistory.LineItemHistory[li.LineItemID];
                             he.OldMasterNumber = oldLIMHistory.LineNumberForDisplay;
                             he.OldMinorNumber = li.Number;
-                            // A line added to an existing master becomes Create unless it came
+                            // A line added to an existing master becomes Add unless it came
                             // from a line in another quote. In that case CreateLineItemHistoryNote
-                            // has already set CopyLine and the note.
+                            // has already set Copy and the note.
                             if (li.OriginalLineItemID == Guid.Empty || !CreateLineItemHistoryNote(li.OriginalLineItemID, quoteID, ref he, conn, trans))
                             {
-                                he.HistoryAction = HistoryAction.Create;
+                                he.HistoryAction = HistoryAction.Add;
                             }
                         }
                         else

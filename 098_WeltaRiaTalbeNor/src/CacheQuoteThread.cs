@@ -237,7 +237,7 @@ namespace WeltaRia.TalbeNor
 				{
 					try
 					{
-						foreach (Guid g in m_oLDA.GetDirtyQuotes((int)LocalQuoteDirtyBit.LocalLinePrice, false, Guid.Empty))
+						foreach (Guid g in m_oLDA.GetDirtyQuotes((int)LocalQuoteDirtyBit.UploadToCache, false, Guid.Empty))
 						{
 							if (fKill == false)
 							{
@@ -259,7 +259,7 @@ namespace WeltaRia.TalbeNor
 												if (m_oLDA.SaveQuoteToCache(q, true))
 												{
 													//Mark the quote as clean in our database
-													m_oLDA.UpdateQuoteDirtyBit(q.QuotationID, LocalQuoteDirtyBit.NoBitSet);				
+													m_oLDA.UpdateQuoteDirtyBit(q.QuotationID, LocalQuoteDirtyBit.None);				
 													WriteMessage("Cached Quote : " + q.UserQuoteNumber);
 												
 												}

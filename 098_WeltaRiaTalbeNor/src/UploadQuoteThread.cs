@@ -429,7 +429,7 @@ namespace WeltaRia.TalbeNor
                                 {
                                     if (fKill)
                                         break;
-                                    this.DoProcessQuote(QuoteID, false, LocalQuoteDirtyBit.Dirty, singleRunOnClosing);
+                                    this.DoProcessQuote(QuoteID, false, LocalQuoteDirtyBit.UploadToServer, singleRunOnClosing);
                                 }
 
                                 // Checked between the steps so a stop request skips step 2 and
@@ -450,7 +450,7 @@ namespace WeltaRia.TalbeNor
                                 {
                                     if (fKill)
                                         break;
-                                    this.DoProcessQuote(QuoteID, false, LocalQuoteDirtyBit.Child, singleRunOnClosing);
+                                    this.DoProcessQuote(QuoteID, false, LocalQuoteDirtyBit.JustUploadChildQuoteFlag, singleRunOnClosing);
                                 }
                             }
                             else
@@ -563,7 +563,7 @@ namespace WeltaRia.TalbeNor
         /// <param name="QuoteID"></param>
         public bool DoProcessQuote(Guid QuoteID, bool TrackErrors)
         {
-            return this.DoProcessQuote(QuoteID, TrackErrors, LocalQuoteDirtyBit.Dirty, false);
+            return this.DoProcessQuote(QuoteID, TrackErrors, LocalQuoteDirtyBit.UploadToServer, false);
         }
 
         /// <summary>
@@ -599,7 +599,7 @@ namespace WeltaRia.TalbeNor
                         return false;
                     }
 
-                    if (dirtyBit == LocalQuoteDirtyBit.Child)
+                    if (dirtyBit == LocalQuoteDirtyBit.JustUploadChildQuoteFlag)
                     {
                         bResult = usAsync.DoUpdateChildQuoteFlag(QuoteID, TrackErrors, m_oAppConfig, ref m_alErrorMessages);
                     }

@@ -68,10 +68,10 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 				WorkOrder oWorkOrder = oWorkOrderGroup.WorkOrders[0];
 				m_ConfiguratorTypes = oWorkOrder.ConfiguratorType;
 			}
-			// Standard and OutsideConfigurator groups pick from a list of open quantities; every
+			// WindowAndDoor and OutsideConfigurator groups pick from a list of open quantities; every
 			// other configurator type types a free quantity. If the group has no work orders, the
 			// configurator type stays unset.
-			if (m_ConfiguratorTypes!=ConfiguratorTypes.Standard && m_ConfiguratorTypes!=ConfiguratorTypes.OutsideConfigurator)
+			if (m_ConfiguratorTypes!=ConfiguratorTypes.WindowAndDoor && m_ConfiguratorTypes!=ConfiguratorTypes.OutsideConfigurator)
 			{
 				this.txtQtyLoaded.Visible = true;
 				this.cbxLoadQty.Visible = false;
@@ -134,7 +134,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 		private bool VerifyInput()
 		{
 			bool bResult = false;
-			if (m_ConfiguratorTypes!=ConfiguratorTypes.Standard && m_ConfiguratorTypes!=ConfiguratorTypes.OutsideConfigurator)
+			if (m_ConfiguratorTypes!=ConfiguratorTypes.WindowAndDoor && m_ConfiguratorTypes!=ConfiguratorTypes.OutsideConfigurator)
 			{
 				//validate there must be box qty only contain number
 				try

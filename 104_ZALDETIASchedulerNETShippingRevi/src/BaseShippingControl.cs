@@ -600,7 +600,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
             {
                 //split flag==true -> do not move -> Old line
                 //old WorkOrder is not for split workorder
-                if (((oWorkOrder.ConfiguratorType == ConfiguratorTypes.Traditional) && !oWorkOrder.SplitFlag) ||
+                if (((oWorkOrder.ConfiguratorType == ConfiguratorTypes.WindowAndDoor) && !oWorkOrder.SplitFlag) ||
                      (oWorkOrder.ConfiguratorType == ConfiguratorTypes.Assembly) ||
                      (oWorkOrder.ConfiguratorType == ConfiguratorTypes.ShippingAssembly) ||
                      ((oWorkOrder.ConfiguratorType == ConfiguratorTypes.KitChild) && !oWorkOrder.SplitFlag))

@@ -409,7 +409,7 @@ INSERT INTO Configurators (ConfiguratorID, ConfiguratorType, ConfiguratorName, A
     ('5d6c1a0e-3b59-4f0e-9a55-0d1b3c7e1101', 11, 'Manual Line', 'ZALDETIA.ManualLineConfigurator.dll', 'ZALDETIA.ManualLineConfigurator.ManualLineConfigurator', '2026-01-01 00:00:00', 0, '5d6c1a0e-3b59-4f0e-9a55-0d1b3c7e1102', 3),
     ('5d6c1a0e-3b59-4f0e-9a55-0d1b3c7e3601', 611, 'ProductConfigurator360', 'ZALDETIA.ProductConfigurator360.dll', 'ZALDETIA.ProductConfigurator360.ProductConfigurator360', '2026-01-01 00:00:00', 0, '5d6c1a0e-3b59-4f0e-9a55-0d1b3c7e3602', 4),
     ('5d6c1a0e-3b59-4f0e-9a55-0d1b3c7e1301', 13, 'Parts', 'PartsConfigurator.dll', 'ZALDETIA.PartsConfigurator.PartsConfigurator', '2026-01-01 00:00:00', 0, '5d6c1a0e-3b59-4f0e-9a55-0d1b3c7e1302', 5);
--- The window and door configurator (type WindowDoor), its sun room variant as the secondary class, working in the PK
+-- The window and door configurator (type WindowAndDoor), its sun room variant as the secondary class, working in the PK
 -- installation's folder (Configurators\PP\PP1, PK version 1, the VB PK libraries, the SQLite product database).
 INSERT INTO Configurators (ConfiguratorID, ConfiguratorType, ConfiguratorName, AssemblyName, ClassName, SecondaryClassName, SecondaryConfiguratorName, LastUpdateCheck, TTL, CurrentVersion, fldOrder) VALUES
     ('5d6c1a0e-3b59-4f0e-9a55-0d1b3c7e0001', 0, 'Window and Door', 'Configurator.dll', 'WeltaRia.WindowAndDoorConfigurator', 'WeltaRia.SunRoomConfigurator', 'Sun Room', '2026-01-01 00:00:00', 0, '5d6c1a0e-3b59-4f0e-9a55-0d1b3c7e0002', 0);

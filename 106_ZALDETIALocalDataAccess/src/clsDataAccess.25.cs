@@ -345,15 +345,15 @@ namespace ZALDETIA.LocalDataAccess {
                 return false;
             }
 
-            // In cache mode, a quote whose local dirty bit is Dirty keeps that value. Otherwise it
-            // becomes FromCloudButDontKill for full data with the cache enabled, and Clean in all
+            // In cache mode, a quote whose local dirty bit is UploadToServer keeps that value. Otherwise it
+            // becomes FromCloudButDontKill for full data with the cache enabled, and None in all
             // other cases.
-            if (m_oAppConfig == null || !m_oAppConfig.SaveAndOpenQuoteFromTheCache || GetQuoteDirtyBit(quote.QuotationID) != (int)LocalQuoteDirtyBit.Dirty) {
+            if (m_oAppConfig == null || !m_oAppConfig.SaveAndOpenQuoteFromTheCache || GetQuoteDirtyBit(quote.QuotationID) != (int)LocalQuoteDirtyBit.UploadToServer) {
                 if (!quote.PartialDataOnly && this.QuoteCacheOptions.Enabled) {
                     UpdateQuoteDirtyBit(quote.QuotationID, LocalQuoteDirtyBit.FromCloudButDontKill);
                 }
                 else {
-                    UpdateQuoteDirtyBit(quote.QuotationID, LocalQuoteDirtyBit.Clean);
+                    UpdateQuoteDirtyBit(quote.QuotationID, LocalQuoteDirtyBit.None);
                 }
             }
             // Any queued background process is cleared after every successful save.

@@ -477,8 +477,8 @@ namespace ZALDETIA.LocalDataAccess
         /// <returns></returns>
         public bool ConfiguratorExists(Guid ConfiguratorID, DbConnection Connection)
         {
-            // Any type other than Unknown counts as existing.
-            return GetConfiguratorType(ConfiguratorID, false, Connection) == ConfiguratorTypes.Unknown ? false : true;
+            // Any type other than ErrorCode counts as existing.
+            return GetConfiguratorType(ConfiguratorID, false, Connection) == ConfiguratorTypes.ErrorCode ? false : true;
         }
 
         /// <summary>

@@ -434,9 +434,9 @@ namespace ZALDETIA.LocalDataAccess
 
 						dataset.Tables[ 0 ].Rows.Add( newRow );
 
-						// Only DropDownList questions with at least one answer have their answers
+						// Only ComboBox questions with at least one answer have their answers
 						// saved. Answers on any other question type are not written.
-						if( question.AvailableAnswers.Count > 0 && question.QuestionType == ProjectQuestionType.DropDownList )
+						if( question.AvailableAnswers.Count > 0 && question.QuestionType == ProjectQuestionType.ComboBox )
 						{
 							foreach( ProjectConfigAnswer answer in question.AvailableAnswers )
 							{
@@ -593,9 +593,9 @@ namespace ZALDETIA.LocalDataAccess
 								}
 
 								// An answer whose QuestionID matches no loaded question is
-								// dropped. Answers for TextBox questions are never attached, even
+								// dropped. Answers for FreeText questions are never attached, even
 								// when rows for them exist.
-								if( found && question.QuestionType != ProjectQuestionType.TextBox )
+								if( found && question.QuestionType != ProjectQuestionType.FreeText )
 								{
 									question.AvailableAnswers.Add( answer );
 								}

@@ -216,10 +216,10 @@ namespace ZALDETIA.LocalDataAccess
                 info.AllLinesPastLRD = Convert.ToBoolean(reader["AllLinesPastLRD"]);
 
             // The optional columns that the tree's query adds for each field type of the metadata.
-            AddDisplayValue(metaData, info, reader, ProjectTreeFieldType.Client, "ClientName");
+            AddDisplayValue(metaData, info, reader, ProjectTreeFieldType.ClientName, "ClientName");
             AddDisplayValue(metaData, info, reader, ProjectTreeFieldType.ClientIntegrationID, "IntegrationID");
-            AddDisplayValue(metaData, info, reader, ProjectTreeFieldType.Contact, "ShipName");
-            AddDisplayValue(metaData, info, reader, ProjectTreeFieldType.Date, "CreationDate");
+            AddDisplayValue(metaData, info, reader, ProjectTreeFieldType.ContactName, "ShipName");
+            AddDisplayValue(metaData, info, reader, ProjectTreeFieldType.CreationDate, "CreationDate");
             AddDisplayValue(metaData, info, reader, ProjectTreeFieldType.PONumber, "PONumber");
         }
 

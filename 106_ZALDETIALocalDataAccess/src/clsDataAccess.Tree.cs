@@ -144,14 +144,14 @@ namespace ZALDETIA.LocalDataAccess
       {
         switch (dfmd.FieldType)
         {
-          case ZALDETIA.CommonLibrary.Quotation.ProjectTreeFieldType.Client:
-            if (!joinedTables.Contains(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Client))
+          case ZALDETIA.CommonLibrary.Quotation.ProjectTreeFieldType.ClientName:
+            if (!joinedTables.Contains(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Clients))
             {
               // Each extra join here ends with ")", matched by one "(" per joined table added
               // below, which gives the nested parentheses that SQL Server Compact needs for
               // several outer joins.
               joinClause += " left outer join clients on clients.clientid = quotes.clientid) ";
-              joinedTables.Add(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Client);
+              joinedTables.Add(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Clients);
             }
             // The optional columns are added in field-metadata order after the fixed columns, and
             // the reader loader is given the same metaData, so both must follow the same column
@@ -159,14 +159,14 @@ namespace ZALDETIA.LocalDataAccess
             sqlStatement += ", Clients.ClientName ";
             break;
           case ZALDETIA.CommonLibrary.Quotation.ProjectTreeFieldType.ClientIntegrationID:
-            if (!joinedTables.Contains(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Client))
+            if (!joinedTables.Contains(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Clients))
             {
               joinClause += " left outer join clients on clients.clientid = quotes.clientid) ";
-              joinedTables.Add(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Client);
+              joinedTables.Add(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Clients);
             }
             sqlStatement += ", Clients.IntegrationID ";
             break;
-          case ZALDETIA.CommonLibrary.Quotation.ProjectTreeFieldType.Contact:
+          case ZALDETIA.CommonLibrary.Quotation.ProjectTreeFieldType.ContactName:
             if (!joinedTables.Contains(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Contacts))
             {
               joinClause += " left outer join contacts on contacts.ClientID = quotes.ContactID) ";
@@ -174,7 +174,7 @@ namespace ZALDETIA.LocalDataAccess
             }
             sqlStatement += ", contacts.ShipName ";
             break;
-          case ZALDETIA.CommonLibrary.Quotation.ProjectTreeFieldType.Date:
+          case ZALDETIA.CommonLibrary.Quotation.ProjectTreeFieldType.CreationDate:
             sqlStatement += ", Quotes.CreationDate ";
             break;
           case ZALDETIA.CommonLibrary.Quotation.ProjectTreeFieldType.PONumber:
@@ -301,23 +301,23 @@ namespace ZALDETIA.LocalDataAccess
       {
         switch (dfmd.FieldType)
         {
-          case ZALDETIA.CommonLibrary.Quotation.ProjectTreeFieldType.Client:
-            if (!joinedTables.Contains(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Client))
+          case ZALDETIA.CommonLibrary.Quotation.ProjectTreeFieldType.ClientName:
+            if (!joinedTables.Contains(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Clients))
             {
               joinClause += " left outer join clients on clients.clientid = quotes.clientid) ";
-              joinedTables.Add(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Client);
+              joinedTables.Add(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Clients);
             }
             sqlStatement += ", Clients.ClientName ";
             break;
           case ZALDETIA.CommonLibrary.Quotation.ProjectTreeFieldType.ClientIntegrationID:
-            if (!joinedTables.Contains(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Client))
+            if (!joinedTables.Contains(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Clients))
             {
               joinClause += " left outer join clients on clients.clientid = quotes.clientid) ";
-              joinedTables.Add(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Client);
+              joinedTables.Add(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Clients);
             }
             sqlStatement += ", Clients.IntegrationID ";
             break;
-          case ZALDETIA.CommonLibrary.Quotation.ProjectTreeFieldType.Contact:
+          case ZALDETIA.CommonLibrary.Quotation.ProjectTreeFieldType.ContactName:
             if (!joinedTables.Contains(ZALDETIA.CommonLibrary.Quotation.ProjectTreeJoinTables.Contacts))
             {
               joinClause += " left outer join contacts on contacts.ClientID = quotes.ContactID) ";
@@ -325,7 +325,7 @@ namespace ZALDETIA.LocalDataAccess
             }
             sqlStatement += ", contacts.ShipName ";
             break;
-          case ZALDETIA.CommonLibrary.Quotation.ProjectTreeFieldType.Date:
+          case ZALDETIA.CommonLibrary.Quotation.ProjectTreeFieldType.CreationDate:
             sqlStatement += ", Quotes.CreationDate ";
             break;
           case ZALDETIA.CommonLibrary.Quotation.ProjectTreeFieldType.PONumber:

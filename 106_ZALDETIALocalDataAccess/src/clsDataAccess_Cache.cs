@@ -239,7 +239,7 @@ namespace ZALDETIA.LocalDataAccess
                 {
                     // This runs on every path, including when verification or the read lock
                     // failed, and releases the read lock, not the master write lock.
-                    m_oCacheOptions.UnLockQuoteDirectory(oQuote, CacheLockFileType.CacheReadLock);
+                    m_oCacheOptions.UnLockQuoteDirectory(oQuote, CacheLockFileType.ReadLock);
                 }
 
                 return bSuccess;
@@ -248,7 +248,7 @@ namespace ZALDETIA.LocalDataAccess
 
         /// <summary>
         /// Thin wrappers returning the cache options' result for taking or releasing the open lock.
-        /// The release uses the RemoteDesktopOpenLock type.
+        /// The release uses the OpenLock type.
         /// </summary>
         public bool LockQuoteOnCacheFromOpen(clsQuotation oQuote)
         {
@@ -264,7 +264,7 @@ namespace ZALDETIA.LocalDataAccess
 
         public bool UnlockQuoteOnCacheFromOpen(clsQuotation oQuote)
         {
-            if (m_oCacheOptions.UnLockQuoteDirectory(oQuote, CacheLockFileType.RemoteDesktopOpenLock))
+            if (m_oCacheOptions.UnLockQuoteDirectory(oQuote, CacheLockFileType.OpenLock))
             {
                 return true;
             }

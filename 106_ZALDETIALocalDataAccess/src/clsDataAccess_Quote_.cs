@@ -406,12 +406,12 @@ namespace ZALDETIA.LocalDataAccess
 
         public ConfiguratorTypes GetConfiguratorType(Guid ConfiguratorID, bool ifNotFoundReturnWindowAndDoor, DbConnection Connection)
         {
-            ConfiguratorTypes oReturnConfiguratorType = ConfiguratorTypes.NotSet;
+            ConfiguratorTypes oReturnConfiguratorType = ConfiguratorTypes.ErrorCode;
             // The cache is read without taking m_oLockObject; only the database path below locks,
-            // and only in VendorMode. A cached NotSet entry is treated as a miss, so it falls
+            // and only in VendorMode. A cached ErrorCode entry is treated as a miss, so it falls
             // through and queries again.
             if (m_oDataAccessCache != null && m_oDataAccessCache.DataCachedByConfiguratorID.ContainsKey(ConfiguratorID)
-                && m_oDataAccessCache.DataCachedByConfiguratorID[ConfiguratorID].ConfiguratorType != ConfiguratorTypes.NotSet)
+                && m_oDataAccessCache.DataCachedByConfiguratorID[ConfiguratorID].ConfiguratorType != ConfiguratorTypes.ErrorCode)
             {
 
                 oReturnConfiguratorType = m_oDataAccessCache.DataCachedByConfiguratorID[ConfiguratorID].ConfiguratorType;
@@ -433,14 +433,14 @@ namespace ZALDETIA.LocalDataAccess
                     if (reader.Read())
                     {
                         // GetInt32 requires the column to be stored as a 32-bit integer. A null
-                        // ConfiguratorType value would throw here, not map to NotSet.
+                        // ConfiguratorType value would throw here, not map to ErrorCode.
                         oReturnConfiguratorType = (ConfiguratorTypes)reader.GetInt32(0);
                     }
                     reader.Close();
 
-                    // NotSet is never written to the cache. An unknown ConfiguratorID therefore
+                    // ErrorCode is never written to the cache. An unknown ConfiguratorID therefore
                     // hits the database on every call instead of caching a miss.
-                    if (m_oDataAccessCache != null && oReturnConfiguratorType != ConfiguratorTypes.NotSet)
+                    if (m_oDataAccessCache != null && oReturnConfiguratorType != ConfiguratorTypes.ErrorCode)
                     {
                         if (!m_oDataAccessCache.DataCachedByConfiguratorID.ContainsKey(ConfiguratorID))
                         {
@@ -461,10 +461,10 @@ namespace ZALDETIA.LocalDataAccess
                 }
             }
 
-            // The Windows fallback is applied after caching, so the cache only ever holds the real
+            // The WindowAndDoor fallback is applied after caching, so the cache only ever holds the real
             // stored type, never this default.
-            if (oReturnConfiguratorType == ConfiguratorTypes.NotSet && ifNotFoundReturnWindowAndDoor)
-                return ConfiguratorTypes.Windows;
+            if (oReturnConfiguratorType == ConfiguratorTypes.ErrorCode && ifNotFoundReturnWindowAndDoor)
+                return ConfiguratorTypes.WindowAndDoor;
             else
                 return oReturnConfiguratorType;
         }

@@ -161,7 +161,7 @@ namespace ZALDETIA.NonConfiguredParts
 			// as a non-configurator part.
 			if (oLI.ProductCode != null && oLI.ProductCode.Trim().Length > 0)
 			{
-				oLI.ConfiguratorType = ConfiguratorTypes.NonConfiguratorPart;
+				oLI.ConfiguratorType = ConfiguratorTypes.NonConfigPart;
 			}
 			else
 			{
@@ -265,7 +265,7 @@ namespace ZALDETIA.NonConfiguredParts
 
 			oLI.LineItemID = Guid.NewGuid();
 			oLI.ConfiguratorID = ConfiguratorID;
-			oLI.ConfiguratorType = ConfiguratorTypes.NonConfiguratorPart;
+			oLI.ConfiguratorType = ConfiguratorTypes.NonConfigPart;
 			oLI.QuantityCanHaveDecimal = oNCI.QuantityCanHaveDecimal;
 
 			if (oNCI.CanHaveLength)

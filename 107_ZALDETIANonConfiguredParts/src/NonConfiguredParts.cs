@@ -989,7 +989,7 @@ namespace ZALDETIA.NonConfiguredParts
             //make it match the orig
             oNewLI.LineItemID = LIID;
             oNewLI.ConfiguratorID = configuratorID;
-            oNewLI.ConfiguratorType = ConfiguratorTypes.NonConfiguredParts;
+            oNewLI.ConfiguratorType = ConfiguratorTypes.NonConfigPart;
             oNewLI.Number = iNumber;
             oNewLI.LineItemOrder = iNumber;
             oNewLI.Quantity = iQty;

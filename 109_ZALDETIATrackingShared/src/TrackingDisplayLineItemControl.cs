@@ -277,7 +277,7 @@ namespace ZALDETIA.TrackingShared
             txtDescription.Text = m_oLineItem.Description;
             // PK and BOM PK versions are shown only for these two configurator types. Other types
             // get a single space.
-            if (((m_oLineItem.ConfiguratorType == ConfiguratorTypes.ConfiguratorVersion1And2) ||
+            if (((m_oLineItem.ConfiguratorType == ConfiguratorTypes.WindowAndDoor) ||
                 (m_oLineItem.ConfiguratorType == ConfiguratorTypes.MDLConfigurator)))
             {
                 lblPKVersionValue.Text = m_oLineItem.PKVersion.ToString();
@@ -286,7 +286,7 @@ namespace ZALDETIA.TrackingShared
             {
                 lblPKVersionValue.Text = " ";
             }
-            if (((m_oLineItem.ConfiguratorType == ConfiguratorTypes.ConfiguratorVersion1And2) ||
+            if (((m_oLineItem.ConfiguratorType == ConfiguratorTypes.WindowAndDoor) ||
            (m_oLineItem.ConfiguratorType == ConfiguratorTypes.MDLConfigurator)))
             {
                 lblBOMPKVersionValue.Text = m_oLineItem.BOMPKVersion.ToString();

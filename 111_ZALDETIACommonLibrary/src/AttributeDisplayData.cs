@@ -370,7 +370,7 @@ namespace ZALDETIA.CommonLibrary
                         bIsWindow = true;
                     }
                 }
-                else if (oLI.ConfiguratorType == ConfiguratorTypes.Window)
+                else if (oLI.ConfiguratorType == ConfiguratorTypes.WindowAndDoor)
                 {
                     bIsWindow = true;
                 }

@@ -388,7 +388,7 @@ namespace ZALDETIA.CommonLibrary
 								return pricingTotals;
 							switch (li.ConfiguratorType)
                             {
-								case ConfiguratorTypes.SystemUnit:
+								case ConfiguratorTypes.WindowAndDoor:
 									// Only system units and non-config parts add to these totals.
 									// Value adds and other types are left out.
 									pricingTotals.CustomerUnitTotal += li.CustomerExtendedPrice - Convert.ToDouble(pricingTotals.QuoteDiscountTotals[li.LineItemID].CustomerPriceDiscount * pricingTotals.QuoteDiscountTotals[li.LineItemID].ItemQty);

@@ -233,7 +233,7 @@ namespace ZALDETIA.Tools.Testing
 			// the user is a manufacturer.
 			m_oAppObject.VersionIDNoAppDomain = 
 				m_oAppObject.LocalDataAccess.GetCurrentVersionID(
-				m_oAppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.Base));
+				m_oAppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor));
 
 
 			//Deal with permission to view all Quotes.
@@ -458,7 +458,7 @@ namespace ZALDETIA.Tools.Testing
 								if (!SkipLocalSave)
 								{
 									m_oAppObject.LocalDataAccess.UpdateQuoteDirtyBit(
-										QuoteToSave.QuotationID, LocalQuoteDirtyBit.Saved);
+										QuoteToSave.QuotationID, LocalQuoteDirtyBit.None);
 								}
 							}
 							else
@@ -723,7 +723,7 @@ namespace ZALDETIA.Tools.Testing
 								// server SQL access.
 								if (m_oAppObject.User.Manufacturer)
 								{
-									m_oAppObject.RemoteDataAccessSQL.UpdateQuoteStatus(QuoteToOrder.QuotationID, QuoteStatus.Order);
+									m_oAppObject.RemoteDataAccessSQL.UpdateQuoteStatus(QuoteToOrder.QuotationID, QuoteStatus.Ordered);
 								}
 								bSuccess = true;
 							}

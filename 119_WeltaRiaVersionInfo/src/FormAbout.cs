@@ -107,7 +107,7 @@ namespace WeltaRia.VersionInfo
                     if (m_bIsManufacturer || cs.AssemblyName.ToUpper() != CUSTOM_LINE_ITEM_DLL.ToUpper())
                     {
                         ListViewItem item = new ListViewItem(cs.ConfiguratorName);
-                        if (cs.ConfiguratorType == (int)ConfiguratorTypes.CatalogPricing)
+                        if (cs.ConfiguratorType == (int)ConfiguratorTypes.Catalog)
                         {
                             // Catalog pricing shows the latest version from the version list, not
                             // the struct's own PKVersion; 1 when the list has no entry.
@@ -344,9 +344,9 @@ namespace WeltaRia.VersionInfo
             int rv = 1;
 
             // read the latest version list
-            if (m_oConfigLatestVersionList != null && m_oConfigLatestVersionList.ContainsKey(ConfiguratorTypes.CatalogPricing))
+            if (m_oConfigLatestVersionList != null && m_oConfigLatestVersionList.ContainsKey(ConfiguratorTypes.Catalog))
             {
-                rv = (int)m_oConfigLatestVersionList[ConfiguratorTypes.CatalogPricing];
+                rv = (int)m_oConfigLatestVersionList[ConfiguratorTypes.Catalog];
             }
 
             return rv;

@@ -639,7 +639,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 							sSelectFields += ", Quotes.CreationDate ";
 							break;
 
-						case ProjectTreeFieldType.PO:
+						case ProjectTreeFieldType.PONumber:
 							sSelectFields += ", Quotes.PONumber ";
 							break;
 					}

@@ -192,7 +192,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // The schema version selects both the stored procedure and whether the XML columns
                 // come back compressed.
                 version = GetQuoteSchemaVersion(quote.QuoteID);
-                useNewVersion = version == QuoteRowSchemaVersions.Version2;
+                useNewVersion = version == QuoteRowSchemaVersions.VersionTwo;
 
                 // Settings stay null when none are given, and are passed down to the line item
                 // load as they are.
@@ -489,7 +489,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 ppslimlist = new StandardLineItemMasterList();
 
                 // determine schema version and use the proper sproc
-                if (version == QuoteRowSchemaVersions.Version2)
+                if (version == QuoteRowSchemaVersions.VersionTwo)
                     lineItemMasterSproc = "LoadAllIntegrationLineItemMasterV2";
                 else
                     lineItemMasterSproc = "LoadAllIntegrationLineItemMasterV1";

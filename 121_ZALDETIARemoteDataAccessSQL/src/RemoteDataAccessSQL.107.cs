@@ -87,7 +87,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 GetAdditionalIntegrationSettingBool(additionalSettings, "IncludeLineExtraData", ref getLineExtraData);
 
                 //select the stored proc
-                if (version == QuoteRowSchemaVersions.Version2)
+                if (version == QuoteRowSchemaVersions.VersionTwo)
                 {
                     lineItemStoredProc = "LoadAllIntegrationLineItemV2";
                 }
@@ -282,7 +282,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     //this would also save a lot time when receiving an quote because the string would not need 
                     //to be assigned to another object 
                     //and then saved to the DB
-                    if (version == QuoteRowSchemaVersions.Version2)
+                    if (version == QuoteRowSchemaVersions.VersionTwo)
                     {
                         if (sqlReader["DescriptionComp"] != System.DBNull.Value)
                         {

@@ -101,10 +101,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			
 			// Optional display values are added only for field types present in the metadata, so
 			// hidden fields cost nothing on the tree nodes.
-			if(metaData.ContainsType(ProjectTreeFieldType.Client))
+			if(metaData.ContainsType(ProjectTreeFieldType.ClientName))
 			{
 				if(reader["ClientName"] != DBNull.Value)
-					info.OtherDisplayValues.AddNew(ProjectTreeFieldType.Client, (string)reader["ClientName"]);
+					info.OtherDisplayValues.AddNew(ProjectTreeFieldType.ClientName, (string)reader["ClientName"]);
 			}
 
 			if(metaData.ContainsType(ProjectTreeFieldType.IntegrationCode))
@@ -501,8 +501,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		#region QuoteFlag
 		public override void ClearQuoteError(Guid QuoteID)
 		{
-			// Clearing stores Success with a null message.
-			UpdateQuoteErrorStatusAndMessage(QuoteID, QuoteErrors.Success, null);			
+			// Clearing stores None with a null message.
+			UpdateQuoteErrorStatusAndMessage(QuoteID, QuoteErrors.None, null);			
 		}
 		
 		public override void UpdateReadOnlyFlag(Guid QuoteID, bool ReadOnly)

@@ -365,7 +365,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     {
                         cmdGetList.CommandTimeout = CommandTimeOut;
                         cmdGetList.CommandType = CommandType.Text;
-                        a_oProject.Status = CommonLibrary.Quotation.QuoteStatus.NotSet;
+                        a_oProject.Status = CommonLibrary.Quotation.QuoteStatus.None;
                         using (SqlDataReader a_oReader = cmdGetList.ExecuteReader())
                         {
 

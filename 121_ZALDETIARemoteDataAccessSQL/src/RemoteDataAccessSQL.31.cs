@@ -145,11 +145,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // listed stops the load with an exception instead of returning a partial quote.
                 switch (Version)
                 {
-                    case QuoteRowSchemaVersions.v1SavedFromWTSPDAOrEarlier:
+                    case QuoteRowSchemaVersions.VersionOne:
                         returnvalue = LoadQuoteSchemaVersionOne(quote, oPPlusConn);
                         break;
 
-                    case QuoteRowSchemaVersions.v2SavedFromWTSPDAOrLater:
+                    case QuoteRowSchemaVersions.VersionTwo:
                         returnvalue = LoadQuoteSchemaVersionTwo(quote, oPPlusConn);
                         break;
                     default:

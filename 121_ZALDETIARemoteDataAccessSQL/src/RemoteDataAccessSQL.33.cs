@@ -266,11 +266,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
             switch (quoteRowSchemaVersion)
             {
-                case QuoteRowSchemaVersions.SchemaVersionOne:
+                case QuoteRowSchemaVersions.VersionOne:
                     LoadLineItemSchemaVersionOne(lineItem, pplusConn, LineItemTablesInUse, loadingOptions);
                     break;
 
-                case QuoteRowSchemaVersions.SchemaVersionTwo:
+                case QuoteRowSchemaVersions.VersionTwo:
 
                     LoadLineItemSchemaVersionTwo(lineItem, pplusConn, LineItemTablesInUse, loadingOptions);
                     break;

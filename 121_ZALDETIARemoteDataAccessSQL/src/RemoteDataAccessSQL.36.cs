@@ -53,11 +53,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 existingLine = new LineItemExistingData(lineItem.LineItemID);
 
             //cancel checking starts
-            if (lineItem.Canceled == CanceledStatus.Canceled)
+            if (lineItem.Canceled == CanceledStatus.True)
             {
                 // Inventory and status are updated only when a stored line moves from not canceled
                 // to canceled, so saving an already canceled line again does not repeat that work.
-                if (existingLine.LineExists == true && existingLine.Canceled == CanceledStatus.NotCanceled)
+                if (existingLine.LineExists == true && existingLine.Canceled == CanceledStatus.False)
                     UpdateInventoryAndStatusForCanceledLine(lineItem, conn, trans);
                 // A line canceled before it was ever saved has no inventory to release; it is only
                 // marked canceled for manufacturing.

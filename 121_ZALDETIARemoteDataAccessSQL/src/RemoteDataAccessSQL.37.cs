@@ -515,7 +515,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         using (SqlDataReader oReader = cmd.ExecuteReader())
                         {
                             // A quote that exists but has a NULL RowVersion stays
-                            // VersionPreHistory. A missing quote becomes CurrentVersion only when
+                            // VersionPreHistory. A missing quote becomes VersionTwo (the current one) only when
                             // there are no settings or SwitchToLatestDBSchemaVersion is on;
                             // otherwise it also stays VersionPreHistory.
                             if (oReader.Read())
@@ -527,7 +527,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             }
                             else if ((AppConfig == null) || ((AppConfig != null) && AppConfig.SwitchToLatestDBSchemaVersion))
                             {//sets to cart db schema version if or in cart or quote does not exist
-                                returncode = QuoteRowSchemaVersions.CurrentVersion;
+                                returncode = QuoteRowSchemaVersions.VersionTwo;
                             }
                         }
                     }

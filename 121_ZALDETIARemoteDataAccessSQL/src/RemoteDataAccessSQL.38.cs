@@ -124,7 +124,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     cmd.CommandType = CommandType.Text;
                     // @ConfigID is bound although neither query text references it; the lookup
                     // still runs a query on this connection for each call.
-                    cmd.Parameters.AddWithValue("@ConfigID", GetConfiguratorID(ConfiguratorTypes.MainPK, conn, trans).ToString());
+                    cmd.Parameters.AddWithValue("@ConfigID", GetConfiguratorID(ConfiguratorTypes.WindowAndDoor, conn, trans).ToString());
                     // @LCID is bound even when it is -1 and the query text has no @LCID
                     // placeholder.
                     cmd.Parameters.AddWithValue("@LCID", LCID);

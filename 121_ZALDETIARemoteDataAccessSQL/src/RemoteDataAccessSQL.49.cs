@@ -359,7 +359,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // These calls take no connection or transaction, so they run outside the
                 // transaction passed in here.
                 clsLineItemMaster sourceLIM = LoadLineItemMaster(oLIM.SourceLineItemMaster);
-                sourceLIM.ReturnLIM = ReturnLIMTypes.Normal;
+                sourceLIM.ReturnLIM = ReturnLIMTypes.None;
                 Guid quoteID = GetQuoteIDFromLineItemMaster(sourceLIM.LineItemMasterID);
                 AddSmartLineItemMaster(quoteID, sourceLIM);
             }

@@ -565,10 +565,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                 switch (quoteRowSchemaVersion)
                 {
-                    case QuoteRowSchemaVersions.One:
+                    case QuoteRowSchemaVersions.VersionOne:
                         LoadLineItemMasterSchemaVersionOne(lineItemMaster, loadingOptions, conn);
                         break;
-                    case QuoteRowSchemaVersions.Two:
+                    case QuoteRowSchemaVersions.VersionTwo:
                         LoadLineItemMasterSchemaVersionTwo(lineItemMaster, loadingOptions, conn);
                         break;
                     default:

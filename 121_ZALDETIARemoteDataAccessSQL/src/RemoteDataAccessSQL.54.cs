@@ -462,7 +462,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			// ManufacturingStatus is sent only for a new line that is already Approved and active.
 			// For an existing line the stored status is left alone, so a save from an older copy
 			// cannot overwrite it.
-			if (!(existingData.LineExists) && oLI.ManufacturingStatus == (int) ManufacturingStatus.Approved && oLI.Canceled == CanceledStatus.IsActive)
+			if (!(existingData.LineExists) && oLI.ManufacturingStatus == (int) ManufacturingStatus.Approved && oLI.Canceled == CanceledStatus.False)
 			{
 				cmd.Parameters.Add ("@ManufacturingStatus", SqlDbType.Int).Value = oLI.ManufacturingStatus;
 			}

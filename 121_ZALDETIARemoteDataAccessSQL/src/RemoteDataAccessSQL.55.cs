@@ -107,12 +107,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 {
                     cmd.Parameters.Add("@UnitConfigurationComp", SqlDbType.Image).Value = oIM.UnitConfigurationNative;
 
-                    // The history XML blob is only built when a Unit configurator is present.
+                    // The history XML blob is only built when a window and door configuration is present.
                     // Otherwise @UnitConfigurationHistoryXMLComp is not added on this path, even
                     // though @UnitConfigurationComp is.
-                    if (oIM.ConfiguratorTypeCount(ConfiguratorTypes.Unit) > 0)
+                    if (oIM.ConfiguratorTypeCount(ConfiguratorTypes.WindowAndDoor) > 0)
                     {
-                        AttributeDisplayData oUnitConfigHistoryXML = new AttributeDisplayData(oIM, oIM.GetConfiguratorID(ConfiguratorTypes.Unit), false, false);
+                        AttributeDisplayData oUnitConfigHistoryXML = new AttributeDisplayData(oIM, oIM.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor), false, false);
 
                         byte[] oZippedHistoryXML = Zip.ZipData(oUnitConfigHistoryXML.GetSerialization(true));
                         cmd.Parameters.Add("@UnitConfigurationHistoryXMLComp", SqlDbType.VarBinary).Value = oZippedHistoryXML;

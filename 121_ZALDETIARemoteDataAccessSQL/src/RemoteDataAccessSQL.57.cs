@@ -703,8 +703,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
             cmd.Parameters.Add("@WasCertified", SqlDbType.Int).Value = oQD.WasCertified;
 
-            // The row schema version is always Version1, whatever the quote contains.
-            cmd.Parameters.Add("@RowVersion", SqlDbType.Int).Value = Convert.ToInt32(QuoteRowSchemaVersions.Version1);
+            // The row schema version is always VersionOne, whatever the quote contains.
+            cmd.Parameters.Add("@RowVersion", SqlDbType.Int).Value = Convert.ToInt32(QuoteRowSchemaVersions.VersionOne);
 
             cmd.Parameters.Add("@POOrderRoutingID", SqlDbType.Int).Value = oQD.POOrderRoutingID;
             cmd.Parameters.Add("@SpecialRoutingCharge", SqlDbType.Money).Value = oQD.SpecialRoutingCharge;
@@ -881,7 +881,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 cmd.Parameters.Add("@WorkflowQueueLastChangedDate", SqlDbType.DateTime).Value = oQD.WorkflowQueueLastChangedDate;
             }
 
-            if (oQD.ServiceType == ServiceTypes.None)
+            if (oQD.ServiceType == ServiceTypes.NotSpecified)
             {
                 cmd.Parameters.Add("@ServiceType", SqlDbType.TinyInt).Value = DBNull.Value;
             }

@@ -738,7 +738,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			if(LoadLineItems)
 			{
 				// Line items are loaded only when the master row existed.
-				LoadAllLineItemsForMaster(oIM.LineItemMasterID, oIM, QuoteRowSchemaVersions.Version_1, loadingOptions, conn);
+				LoadAllLineItemsForMaster(oIM.LineItemMasterID, oIM, QuoteRowSchemaVersions.VersionOne, loadingOptions, conn);
 				// Called after the lines are loaded so that each loaded line takes the master's
 				// StopType.
 				oIM.SetStopTypeForAll(oIM.StopType);
@@ -788,7 +788,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 			// Skipped when the procedure returned no row, leaving lim as passed in.
 			if(LoadLineItems)
 			{
-				LoadAllLineItemsForMaster(lim.LineItemMasterID, lim, QuoteRowSchemaVersions.Version_2, loadingOptions, conn);
+				LoadAllLineItemsForMaster(lim.LineItemMasterID, lim, QuoteRowSchemaVersions.VersionTwo, loadingOptions, conn);
 				lim.SetStopTypeForAll(lim.StopType);
 			}
 

@@ -325,9 +325,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // is loaded from the hash store, which needs hashing to be enabled.
                 if (lim.IsUnitConfigurationLoaded) // unit config is loaded already
                 {
-                    if (lim.ConfiguratorTypeCount(ConfiguratorTypes.Primary) > 0) // There is a configuration
+                    if (lim.ConfiguratorTypeCount(ConfiguratorTypes.WindowAndDoor) > 0) // There is a configuration
                     {
-                        AttributeDisplayData oData = new AttributeDisplayData(lim, lim.GetConfiguratorID(ConfiguratorTypes.Primary), false, false);
+                        AttributeDisplayData oData = new AttributeDisplayData(lim, lim.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor), false, false);
                         newAttributeXML = oData.GetSerialization(true); // to save from old way of loading
                     }
                 }

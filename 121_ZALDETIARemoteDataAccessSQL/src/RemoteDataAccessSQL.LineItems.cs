@@ -35,11 +35,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
             // Pre-condition
             loadingOptions = loadingOptions ?? new LineLoadingOptions();
-            // The loader is chosen from the quote's row schema version. V1 quotes go through the
+            // The loader is chosen from the quote's row schema version. VersionOne quotes go through the
             // bulk V2 loader, and all other versions load each line one at a time.
             var eQuoteRowSchemaVersion = GetQuoteSchemaVersion(quoteID);
 
-            if (eQuoteRowSchemaVersion == QuoteRowSchemaVersions.V1)
+            if (eQuoteRowSchemaVersion == QuoteRowSchemaVersions.VersionOne)
             {
                 rc = GetAllLineItemMastersV2(quoteID, loadingOptions);
             }

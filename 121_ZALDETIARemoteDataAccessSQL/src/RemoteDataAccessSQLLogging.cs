@@ -612,12 +612,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         /// <summary>
         /// Has no logging scope of its own. It goes through this class's
-        /// UpdateQuoteErrorStatusAndMessage with NoError and a null message rather than calling the
+        /// UpdateQuoteErrorStatusAndMessage with None and a null message rather than calling the
         /// inner layer directly, so clearing an error is the same as writing a no-error status.
         /// </summary>
         public override void ClearQuoteError(Guid QuoteID)
         {
-            UpdateQuoteErrorStatusAndMessage(QuoteID, QuoteErrors.NoError, null);
+            UpdateQuoteErrorStatusAndMessage(QuoteID, QuoteErrors.None, null);
         }
 
         public override void ClearQuoteFlag(Guid QuoteID)

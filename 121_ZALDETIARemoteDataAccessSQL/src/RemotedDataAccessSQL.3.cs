@@ -633,12 +633,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
         }
 
         /// <summary>
-        /// Clearing means setting the status to QuoteErrors.NoError with a null message through
+        /// Clearing means setting the status to QuoteErrors.None with a null message through
         /// UpdateQuoteErrorStatusAndMessage. Any token handling happens inside that method.
         /// </summary>
         public override void ClearQuoteError(Guid QuoteID)
         {
-            UpdateQuoteErrorStatusAndMessage(QuoteID, QuoteErrors.NoError, null);
+            UpdateQuoteErrorStatusAndMessage(QuoteID, QuoteErrors.None, null);
         }
 
         /// <summary>

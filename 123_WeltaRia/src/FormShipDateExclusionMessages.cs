@@ -98,7 +98,7 @@ namespace WeltaRia
                 {
                     foreach (clsLineItem oLI in oLIM.LineItems)
                     {
-                        if (oLI.Canceled != CanceledStatus.Canceled)
+                        if (oLI.Canceled != CanceledStatus.True)
                         {
                             if (!m_AllLineItems.Contains(oLI.LineItemID))
                             {

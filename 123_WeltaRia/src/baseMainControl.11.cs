@@ -153,7 +153,7 @@ namespace WeltaRia
 			// PO has not changed since the last leave, so it is not shown again.
 			if (txtPurchaseOrder.Text.Length > 0 && txtPurchaseOrder.Text != m_sPrevPO && ConfigValues.ContainsKey(REQUIRED_DATA_FIELD_PURCHASEORDER) && ConfigValues[REQUIRED_DATA_FIELD_PURCHASEORDER].CheckForDuplicate
 				&& VerifyPONumber(false, false) == baseMainControl.PONumberValidationResults.Duplicate
-				&& oQuote.Status != CommonLibrary.Quotation.QuoteStatus.Order && oQuote.Status != CommonLibrary.Quotation.QuoteStatus.CommitRequest)
+				&& oQuote.Status != CommonLibrary.Quotation.QuoteStatus.Ordered && oQuote.Status != CommonLibrary.Quotation.QuoteStatus.CommitRequest)
 			{
 				MessageBox.Show(BaseQuoteHeaderResources.Strings.TheEnteredPurchaseOrderAlreadyExists, BaseQuoteHeaderResources.Strings.Warning);
 			}

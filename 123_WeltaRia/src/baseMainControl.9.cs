@@ -52,7 +52,7 @@ namespace WeltaRia
             // moved to the first valid shipping day.
             switch (oQuote.Status)
             {
-                case QuoteStatus.Order:
+                case QuoteStatus.Ordered:
                 case QuoteStatus.FInv:
                     if (clsUserObject.ValidateSecurity("ReOrderQuote"))
                         FindFirstValidShippingDay();
@@ -599,7 +599,7 @@ namespace WeltaRia
             bool needUpdateTaxes = m_bCopyTaxCode || (ForceUpdateLines && isDifferentTaxCode);
 
             // Orders and final invoices are updated only for users with ReOrderQuote.
-            if ((oQuote.Status != QuoteStatus.Order && oQuote.Status != QuoteStatus.FInv) || clsUserObject.ValidateSecurity("ReOrderQuote"))
+            if ((oQuote.Status != QuoteStatus.Ordered && oQuote.Status != QuoteStatus.FInv) || clsUserObject.ValidateSecurity("ReOrderQuote"))
                 if (ZALDETIA.HelperClasses.PricingHelper.UpdateTaxesFromTaxCode(oQuote, ctc, t1Rate, t2Rate, appConfig, needUpdateTaxes))
                 {
                     bUpdated = true;

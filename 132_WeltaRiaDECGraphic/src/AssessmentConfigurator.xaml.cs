@@ -2000,7 +2000,7 @@ namespace WeltaRia.DECGraphic
                     System.DateTime.Now,
                     TimedInfoOperation.AssessmentApplyMultiChoice1St,
                     true,
-                    ConfiguratorTypes.Standard,
+                    ConfiguratorTypes.WindowAndDoor,
                     Windowset.GetIdentifierForWindowSetList(AssessmentWindowGroup.WindowSets),
                     this.m_oProductConfiguratorConfiguration.ConfiguratorAppObject.ConfiguratorSessionID,
                     true,

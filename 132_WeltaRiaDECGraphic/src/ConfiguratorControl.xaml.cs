@@ -265,7 +265,7 @@ namespace WeltaRia.DECGraphic {
                   .InsertPerformanceRecordOperationTotals(
                     ZALDETIA.CommonLibrary.PerformanceData.OperationType.GuidedProductSelectionUsed,
                     true,
-                    ZALDETIA.CommonLibrary.ConfiguratorTypes.undefined,
+                    ZALDETIA.CommonLibrary.ConfiguratorTypes.NoConfigurator,
                     1,
                     true);
                 ParentForm.UsedGuidedProductSelection = false;
@@ -630,7 +630,7 @@ namespace WeltaRia.DECGraphic {
                         DateTime.Now,
                         ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.HandleFirstLoad,
                         true,
-                        ZALDETIA.CommonLibrary.ConfiguratorTypes.DEC,
+                        ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor,
                         string.Empty,
                         Configuration.ConfiguratorAppObject.ConfiguratorSessionID,
                         true,
@@ -644,7 +644,7 @@ namespace WeltaRia.DECGraphic {
                         DateTime.Now,
                         ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.FirstLoadForEdit,
                         true,
-                        ZALDETIA.CommonLibrary.ConfiguratorTypes.DEC,
+                        ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor,
                         string.Empty,
                         Configuration.ConfiguratorAppObject.ConfiguratorSessionID,
                         true,

@@ -776,7 +776,7 @@ namespace WeltaRia.DECGraphic
                     //Record isometric views: 3D drawings of the primary type
                     if ((m_lDrawings[iIndex].DS.Is3D && m_lDrawings[iIndex].DS.Type == DrawingSectionType.Primary))
                     {
-                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.IsometricViewsPerUserSession, true, ConfiguratorTypes.DEC, 1, true, m_oWindowGroup.DataAccess.CurrentBrandID, m_lDrawings[iIndex].DS.DisplayName);
+                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.IsometricViewsPerUserSession, true, ConfiguratorTypes.WindowAndDoor, 1, true, m_oWindowGroup.DataAccess.CurrentBrandID, m_lDrawings[iIndex].DS.DisplayName);
                     }
                 }
             }

@@ -1818,7 +1818,7 @@ namespace WeltaRia.DECGraphic
 				// and WSID 7 give "TREEID12|WSID7". The caller reads it through QuickCodeForSwitch
 				// together with TypeForSwitch.
 				m_sQuickCodeForSwitch = "TREEID" + iTreeID.ToString() + "|WSID" + iWSID.ToString();
-				m_TypeForSwitch = ConfiguratorTypes.PartsConfigurator;
+				m_TypeForSwitch = ConfiguratorTypes.Part;
 				// Closing with Cancel while m_eDecResult is SwitchProductLineID makes
 				// DecDialogResult return the switch request rather than a plain cancel.
 				this.DialogResult = DialogResult.Cancel;
@@ -2895,7 +2895,7 @@ namespace WeltaRia.DECGraphic
                         AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(
                             m_oDECConfiguration.ConfigurationSessionPerformanceInfo.FinalProductSelectionAnswerTime, DateTime.Now,
                             TimedInfoOperation.DECShowFormTime,
-							true, ConfiguratorTypes.Standard,
+							true, ConfiguratorTypes.WindowAndDoor,
                             string.Empty, this.m_oConfigApp.ConfiguratorSessionID, 
 							false, m_oDECConfiguration.WindowGroup.DataAccess.CurrentBrandID);
                     }
@@ -2906,7 +2906,7 @@ namespace WeltaRia.DECGraphic
                         AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(
                             m_oDECConfiguration.ConfigurationSessionPerformanceInfo.ConfiguratorLaunchedTime, DateTime.Now,
                             TimedInfoOperation.DECEditModeShowFormTime,
-							true, ConfiguratorTypes.Standard,
+							true, ConfiguratorTypes.WindowAndDoor,
                             string.Empty, this.m_oConfigApp.ConfiguratorSessionID, 
 							false, m_oDECConfiguration.WindowGroup.DataAccess.CurrentBrandID);
                     }

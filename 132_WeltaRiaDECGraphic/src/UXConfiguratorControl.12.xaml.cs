@@ -469,7 +469,7 @@ namespace WeltaRia.DECGraphic
 								// re-accepting the same text isn't counted twice.
 								if (sFeatureSearchValue != this.LastFeatureSearchValue)
 								{
-									AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.FeatureSearchValueEntered, true, ConfiguratorTypes.Unknown, 1, true);
+									AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.FeatureSearchValueEntered, true, ConfiguratorTypes.ErrorCode, 1, true);
 								}
 							}
 						}

@@ -356,7 +356,7 @@ namespace WeltaRia.DECGraphic
 						AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(
 							OperationType.PartialProductMatchListResort,
 							true,
-							ConfiguratorTypes.Unknown,
+							ConfiguratorTypes.ErrorCode,
 							1,
 							true);
 					}

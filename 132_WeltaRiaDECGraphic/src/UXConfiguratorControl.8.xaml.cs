@@ -96,7 +96,7 @@ namespace WeltaRia.DECGraphic
                     if (applyLineDefaults.HasValue) //Could be false, so can't simply do an exists check.
                     {
                         if (CanRecordPerformanceData)
-                            ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(applyLineDefaults.Value ? ZALDETIA.CommonLibrary.PerformanceData.OperationType.ApplyCompanyDefaults : ZALDETIA.CommonLibrary.PerformanceData.OperationType.DeclineCompanyDefaults, true, ConfiguratorTypes.DEC, 1, true, CurrentConfigurationBrandID);
+                            ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(applyLineDefaults.Value ? ZALDETIA.CommonLibrary.PerformanceData.OperationType.ApplyCompanyDefaults : ZALDETIA.CommonLibrary.PerformanceData.OperationType.DeclineCompanyDefaults, true, ConfiguratorTypes.WindowAndDoor, 1, true, CurrentConfigurationBrandID);
                         if (applyLineDefaults.Value && Configuration.UserConfigurationChanges != null)
                         {
                             foreach (UserConfigurationChange change in Configuration.UserConfigurationChanges.GetSuggestedChanges(UserConfigurationChangeWorkflows.SuggestedChanges))

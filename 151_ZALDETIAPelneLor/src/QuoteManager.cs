@@ -82,7 +82,7 @@ namespace ZALDETIA.PelneLor
 					// order, so the user can edit it again.
 					if (oe.forcesReset)
 					{
-						if (quote.Status == QuoteStatus.Order_sold) 
+						if (quote.Status == QuoteStatus.Ordered) 
 						{
 							resetQuoteToOpen = true;
 						}

@@ -183,7 +183,7 @@ namespace ZALDETIA.UpdatePK
                 changeLine = false;
                 ZALDETIABox.Show(HelperClasses.Resources.Strings.PermissionDenied, resources.Strings.Error);
             }
-            else if (((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Service)
+            else if (((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.ServiceOrder)
             {
                 clsLineItem li = (clsLineItem)lim.LineItems[0];
                 if (li.Installable == Installable.ServiceAppointment && m_oAppObject.User.ValidateSecurity("CanEditInstallLines"))
@@ -206,7 +206,7 @@ namespace ZALDETIA.UpdatePK
                 changeLine = false;
                 ZALDETIABox.Show(resources.Strings.YouCannotEditChargeLines, resources.Strings.Error);
             }
-            else if (((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.CancellationPenalty)
+            else if (((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.CancellationFee)
             {
                 changeLine = false;
                 ZALDETIABox.Show(resources.Strings.YouCanNotEditCancellationFees, resources.Strings.Error);
@@ -245,7 +245,7 @@ namespace ZALDETIA.UpdatePK
                 // line is treated as cancelled or deleted and opened without changes.
                 foreach (clsLineItem li in lim.LineItems)
                 {
-                    if (!li.Deleted && li.Canceled != CanceledStatus.Cancelled)
+                    if (!li.Deleted && li.Canceled != CanceledStatus.True)
                     {
                         if (li.MaximumQtyEnabled)
                         {
@@ -1026,7 +1026,7 @@ namespace ZALDETIA.UpdatePK
             // stays 0.
             foreach (clsLineItem li in lim.LineItems)
             {
-                if (!li.Deleted && li.Canceled != CanceledStatus.Cancelled)
+                if (!li.Deleted && li.Canceled != CanceledStatus.True)
                 {
                     if (li.MaximumQtyEnabled)
                     {
@@ -1636,7 +1636,7 @@ namespace ZALDETIA.UpdatePK
             // Contract adjustments and return lines skip the locked and missing-product-knowledge
             // check. A locked line can be deleted only when it is missing product knowledge and
             // the programming point allows it.
-            if (!line.ContractAdjustment && line.ReturnLIM == ReturnLIMTypes.NoReturnLIM)
+            if (!line.ContractAdjustment && line.ReturnLIM == ReturnLIMTypes.None)
             {
                 if ((line.IsLocked || line.MissingPK))
                 {
@@ -1662,7 +1662,7 @@ namespace ZALDETIA.UpdatePK
 
             if (line.LineItems.Count > 0)
             {
-                if (((clsLineItem)line.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Service || ((clsLineItem)line.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Assessment)
+                if (((clsLineItem)line.LineItems[0]).ConfiguratorType == ConfiguratorTypes.ServiceOrder || ((clsLineItem)line.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Assessment)
                 {
                     ZALDETIABox.Show(HelperClasses.Resources.Strings.PermissionDenied, resources.Strings.DeleteLineCaption);
                     return;
@@ -1782,7 +1782,7 @@ namespace ZALDETIA.UpdatePK
                                         }
                                         if (!UsedInAnotherChild)
                                         {
-                                            lim2.ReturnLIM = ReturnLIMTypes.NoReturnLIM;
+                                            lim2.ReturnLIM = ReturnLIMTypes.None;
                                         }
                                     }
                                 }
@@ -1870,7 +1870,7 @@ namespace ZALDETIA.UpdatePK
             string title;
             // The prompt and the title are built even when suppressUI is true, because the title
             // is also used for the failure message.
-            string prompt = LineItemMasterHelper.GetCancelConfirmationPrompt(line, m_oAppObject, cancelledStatus == CanceledStatus.Cancelled, out title);
+            string prompt = LineItemMasterHelper.GetCancelConfirmationPrompt(line, m_oAppObject, cancelledStatus == CanceledStatus.True, out title);
             if (!suppressUI)
             {
                 if (MessageBox.Show(prompt, title, MessageBoxButtons.YesNo) != DialogResult.Yes)
@@ -1919,7 +1919,7 @@ namespace ZALDETIA.UpdatePK
                 bool userMayNeedToCancelApptAfterServiceLineCancelShowMessage = false;
                 foreach (clsLineItem oLI in line.LineItems)
                 {
-                    if (oLI.Canceled == CanceledStatus.Cancelled &&
+                    if (oLI.Canceled == CanceledStatus.True &&
                         oLI.ConfiguratorType == ConfiguratorTypes.ServiceOrder)
                     {
                         userMayNeedToCancelApptAfterServiceLineCancelShowMessage = true;
@@ -2263,7 +2263,7 @@ namespace ZALDETIA.UpdatePK
                         fee.CustomerListPrice = caF.Amount;
                         fee.CustomerExtendedPrice = caF.Amount;
                         fee.ListPrice = caF.Amount;
-                        fee.ConfiguratorType = ConfiguratorTypes.CancellationPenalty;
+                        fee.ConfiguratorType = ConfiguratorTypes.CancellationFee;
                         fee.Description = "Cancellation Fee for line " + displayNumber;
                         // The fee line is created with Number -1. Renumbering happens only before
                         // the first order and only if the quote was never booked; otherwise the -1
@@ -2325,7 +2325,7 @@ namespace ZALDETIA.UpdatePK
                         // because both are plain bool values.
                         if (m_oAppObject.AppConfig.EnableLineItemZeroQtyCancel & cancelLineEnabled)
                         {
-                            continueOperation = SetLineCancelledStatusPrivate(quote, oLIM, ZALDETIA.CommonLibrary.Quotation.CanceledStatus.Cancelled, false, false, results);
+                            continueOperation = SetLineCancelledStatusPrivate(quote, oLIM, ZALDETIA.CommonLibrary.Quotation.CanceledStatus.True, false, false, results);
                         }
                         else
                         {
@@ -2537,7 +2537,7 @@ namespace ZALDETIA.UpdatePK
         {
             bool bLIMOutOfDate = false;
             // Do not notify for locked lines or lines missing PK.
-            if (!line.IsLocked && !line.MissingPK && latestVersion.ConfiguratorType == (int)ConfiguratorTypes.Normal)
+            if (!line.IsLocked && !line.MissingPK && latestVersion.ConfiguratorType == (int)ConfiguratorTypes.WindowAndDoor)
             {
                 if (line.TouchQuote.HasAssessmentUnitConfiguration() && m_oAppObject.LinePKVersionIsNotLatest(quote.ClientID, latestVersion, line.TouchQuote.AssessmentBrandID, line.TouchQuote.AssessmentConfiguratorVersion, line.TouchQuote.AssessmentProductKnowledgeVer))
                 {
@@ -2562,7 +2562,7 @@ namespace ZALDETIA.UpdatePK
                 // Any line that is not fully cancelled or deleted, has permission granted and has
                 // items is treated as invalid at once. The per-item date loop therefore runs only
                 // for the remaining lines.
-                if (oLIM.AllLinesCanceledOrDeleted() == false && oLIM.UseablePermission == UseablePermissions.PermissionGranted && oLIM.LineItemCount() > 0)
+                if (oLIM.AllLinesCanceledOrDeleted() == false && oLIM.UseablePermission == UseablePermissions.Valid && oLIM.LineItemCount() > 0)
                 {
                     bIsInvalidDueToProductGroupDates = true;
                 }

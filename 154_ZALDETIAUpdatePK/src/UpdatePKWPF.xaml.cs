@@ -951,7 +951,7 @@ namespace ZALDETIA.UpdatePK
                             //look for a line item from the unit configurator
                             foreach (clsLineItem item in (ArrayList)lim.LineItems)
                             {
-                                if (item.ConfiguratorType == ConfiguratorTypes.Unit)
+                                if (item.ConfiguratorType == ConfiguratorTypes.WindowAndDoor)
                                 {
                                     hasUnitConfigurator = true;
                                     break;

@@ -730,7 +730,7 @@ namespace WeltaRia.UI
 						AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(
 							ConfigurationSessionPerformanceInfo.ConfiguratorLaunchedTime, DateTime.Now,
 							TimedInfoOperation.ConfiguratorStartupTime, true,
-							ConfiguratorTypes.MAIN_WINDOW, string.Empty, m_oConfigApp.ConfiguratorSessionID,
+							ConfiguratorTypes.WindowAndDoor, string.Empty, m_oConfigApp.ConfiguratorSessionID,
 							false);
 						// Resetting to MinValue stops a repeat Loaded event from logging the
 						// startup time a second time.
@@ -1232,7 +1232,7 @@ namespace WeltaRia.UI
 				m_sQuickCodeForSwitch += "|WSID" + WSID.ToString();
 			}
 			this.m_SwitchConfigurators = true;
-			this.m_TypeForSwitch = ConfiguratorTypes.ALT_CARTCONFIGURATOR;
+			this.m_TypeForSwitch = ConfiguratorTypes.Part;
 			// The form closes with false so callers do not treat this as an add. They read
 			// SwitchConfigurator instead.
 			DialogResult = false;

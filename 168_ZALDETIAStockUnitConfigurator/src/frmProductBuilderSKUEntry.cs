@@ -510,12 +510,12 @@ namespace ZALDETIA.StockUnitConfigurator
                         lim.SKUIdentifier = string.Empty;
 
                         ConfiguratorStruct configuratorStructUsed = null;
-                        // Only the first line item's type picks the configurator: Standard uses
-                        // the standard configurator, every other type uses PDCore. LineItems must
+                        // Only the first line item's type picks the configurator: WindowAndDoor uses
+                        // the window and door configurator, every other type uses PDCore. LineItems must
                         // hold at least one entry.
-                        if (((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Standard)
+                        if (((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.WindowAndDoor)
                         {
-                             configuratorStructUsed = m_oLDA.GetNewestVersion(m_oLDA.GetConfiguratorID(ConfiguratorTypes.Standard));
+                             configuratorStructUsed = m_oLDA.GetNewestVersion(m_oLDA.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor));
                         }
                         else
                         {

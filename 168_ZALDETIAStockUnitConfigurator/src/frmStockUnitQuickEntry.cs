@@ -512,11 +512,11 @@ namespace ZALDETIA.StockUnitConfigurator
 
                         ConfiguratorStruct cs = null;
 
-                        // Normal stock units use the newest Normal configurator, and every other
+                        // Normal stock units use the newest window and door configurator, and every other
                         // type uses the newest AdHoc one.
                         if (su.ConfiguratorTypeEnumerated == StockUnitConfiguratorTypes.WindowAndDoor)
                         {
-                            cs = this.m_oLDA.GetNewestVersion(this.m_oLDA.GetConfiguratorID(ConfiguratorTypes.Standard));
+                            cs = this.m_oLDA.GetNewestVersion(this.m_oLDA.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor));
                         }
                         else
                         {

@@ -89,7 +89,7 @@ namespace ZALDETIA.CenterpointUI
             foreach (clsLineItemMaster oLIM in quote)
             {
                 // Masters with no line items and return masters are left out of the list.
-                if (oLIM.LineItems.Count > 0 && oLIM.ReturnLIM != ReturnLIMTypes.ReturnLIM)
+                if (oLIM.LineItems.Count > 0 && oLIM.ReturnLIM != ReturnLIMTypes.Return)
                 {
                     // In first-only mode, each top-level line contributes at most one nested line.
                     // It is passed with liNumber -1, so the list shows only the master number.

@@ -532,7 +532,7 @@ namespace ZALDETIA.CenterpointUI {
                             SyncLineItemMasterIDs(oLIM, oOriginalLIM);
                             //End Tasks #46728: Price protection - process update of line items as of the last protected day needs to be disabled
 
-                            if (!bSuccess || oLIM.UseablePermission != UseablePermissions.Useable || (sErrorCode.Length > 0 && (sErrorCode.Contains(PK_ERROR) || sErrorCode.Contains(PK_FATALERROR)))) {
+                            if (!bSuccess || oLIM.UseablePermission != UseablePermissions.Valid || (sErrorCode.Length > 0 && (sErrorCode.Contains(PK_ERROR) || sErrorCode.Contains(PK_FATALERROR)))) {
                                 // add it to the error list
                                 m_glInvalidLIMs.Add(oLIM.LineItemMasterID);
                             }

@@ -727,7 +727,7 @@ namespace ZALDETIA.CenterpointUI
                 HistoryEntry oEntry = new HistoryEntry();
                 oEntry.ID = Guid.NewGuid();
                 oEntry.QuoteID = oQuote.QuotationID;
-                oEntry.HistoryAction = HistoryAction.Printed;
+                oEntry.HistoryAction = HistoryAction.Print;
                 oEntry.Sequence = 1;
                 oEntry.MachineID = m_oAppObject.User.MachineID;
                 oEntry.UserName = m_oAppObject.User.UserName;

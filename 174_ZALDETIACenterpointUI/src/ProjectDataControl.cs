@@ -199,11 +199,11 @@ namespace ZALDETIA.CenterpointUI
                     {
                         switch (configQuestion.QuestionType)
                         {
-                            case ProjectQuestionType.Text:
+                            case ProjectQuestionType.FreeText:
                                 ((TextBox)curControl).ReadOnly = true;
                                 curControl.BackColor = SystemColors.Control;
                                 break;
-                            case ProjectQuestionType.Note:
+                            case ProjectQuestionType.Notes:
                                 ((RichTextBox)curControl).ReadOnly = true;
                                 curControl.BackColor = SystemColors.Control;
                                 break;
@@ -277,7 +277,7 @@ namespace ZALDETIA.CenterpointUI
             switch (configQuestion.QuestionType)
             {
                 // combobox
-                case ProjectQuestionType.Choice:
+                case ProjectQuestionType.ComboBox:
                     curControl = new ComboBox();
                     // Items and the saved selection are set before the handler below is attached,
                     // so loading an answer raises no change.
@@ -286,7 +286,7 @@ namespace ZALDETIA.CenterpointUI
                     ((ComboBox)curControl).DropDownStyle = ComboBoxStyle.DropDownList;
                     break;
                 // date picker
-                case ProjectQuestionType.Date:
+                case ProjectQuestionType.DatePicker:
                     curControl = new DatePicker();
                     ((DatePicker)curControl).DateChanged += datePicker_DateChanged;
                     ((DatePicker)curControl).EnableNoneButton(true);
@@ -294,7 +294,7 @@ namespace ZALDETIA.CenterpointUI
                     SetUpDatePickerControlAnswer((DatePicker)curControl, projQ);
                     break;
                 // note
-                case ProjectQuestionType.Note:
+                case ProjectQuestionType.Notes:
                     curControl = new RichTextBox();
                     ((RichTextBox)curControl).LostFocus += richTextBox_LostFocus;
                     ((RichTextBox)curControl).MaxLength = 2000;
@@ -312,7 +312,7 @@ namespace ZALDETIA.CenterpointUI
                     }
                     break;
                 // textbox should be the default catch-all
-                case ProjectQuestionType.Text:
+                case ProjectQuestionType.FreeText:
                 default:
                     curControl = new TextBox();
                     ((TextBox)curControl).LostFocus += textBox_LostFocus;
@@ -471,7 +471,7 @@ namespace ZALDETIA.CenterpointUI
                 {
                     actualWritableQs++;
                     // A note counts as three slots, as in BuildControl.
-                    if (configQ.QuestionType == ProjectQuestionType.Note) actualWritableQs += 2;
+                    if (configQ.QuestionType == ProjectQuestionType.Notes) actualWritableQs += 2;
                     if (configQ.Required) m_bReqLblVis = true;
                 }
 
@@ -595,7 +595,7 @@ namespace ZALDETIA.CenterpointUI
                 {
                     if (configQ.Required)
                     {
-                        if (configQ.QuestionType == ProjectQuestionType.Date)
+                        if (configQ.QuestionType == ProjectQuestionType.DatePicker)
                         {
                             bAllAnswered = ((DatePicker)m_dictControlBoxes[configQ.ID]).Value > DateTime.MinValue;
                         }
@@ -635,7 +635,7 @@ namespace ZALDETIA.CenterpointUI
                     // Dates are stored as MM/dd/yyyy in the invariant culture, the format
                     // SetUpDatePickerControlAnswer parses. DateTime.MinValue is stored as an empty
                     // answer.
-                    if (configQ.QuestionType == ProjectQuestionType.Date)
+                    if (configQ.QuestionType == ProjectQuestionType.DatePicker)
                     {
                         if (((DatePicker)m_dictControlBoxes[iQID]).Value != DateTime.MinValue)
                         {

@@ -881,7 +881,7 @@ namespace ZALDETIA.CenterpointUI
                             m_oAppObject.AppConfig.baseQuoteHeaderConfiguration.ConfigValues.ContainsKey("PurchaseOrder") &&
                             m_oAppObject.AppConfig.baseQuoteHeaderConfiguration.ConfigValues["PurchaseOrder"].CheckForDuplicate &&
                                 //if its ordered order mode and is suppose to be locked then dont check for duplicate.
-                                !(quotation.Status == QuoteStatus.Order 
+                                !(quotation.Status == QuoteStatus.Ordered 
                                         && m_oAppObject.AppConfig.baseQuoteHeaderConfiguration.ConfigValues["PurchaseOrder"].LockIfOrdered))
                             {
                                 m_oAppObject.RemoteDataAccess.DuplicatePONumberClass(quotation.PONumber, quotation.ClientID, quotation.UserQuoteNumber);
@@ -1068,7 +1068,7 @@ namespace ZALDETIA.CenterpointUI
                             m_oAppObject.AppConfig.baseQuoteHeaderConfiguration.ConfigValues.ContainsKey("PurchaseOrder") &&
                             m_oAppObject.AppConfig.baseQuoteHeaderConfiguration.ConfigValues["PurchaseOrder"].CheckForDuplicate &&
                                 //if its ordered order mode and is suppose to be locked then dont check for duplicate.
-                                !(quotation.Status == QuoteStatus.Order && m_oAppObject.AppConfig.baseQuoteHeaderConfiguration.ConfigValues["PurchaseOrder"].LockIfOrdered))
+                                !(quotation.Status == QuoteStatus.Ordered && m_oAppObject.AppConfig.baseQuoteHeaderConfiguration.ConfigValues["PurchaseOrder"].LockIfOrdered))
                             {
                                 m_oAppObject.RemoteDataAccess.DuplicatePONumberClass(quotation.PONumber, quotation.ClientID, quotation.UserQuoteNumber);
                             }
@@ -1086,7 +1086,7 @@ namespace ZALDETIA.CenterpointUI
                     string resultText;
                     if (mbRetVal)
                     {
-                        if (quotation.Status == QuoteStatus.Template)
+                        if (quotation.Status == QuoteStatus.QuoteTemplate)
                         {
                             var tmpTemplate = new clsTemplate();
                             tmpTemplate = m_oAppObject.LocalDataAccess.GetTemplateByQuoteID(quotation.QuotationID);

@@ -927,7 +927,7 @@ namespace ZALDETIA.ManualLineConfigurator.UI
 
 			oLineItem.Description = txtDescription.Text;
 			oLineItem.Quantity = int.Parse(txtQuantity.Text);
-			oLineItem.ConfiguratorType = ConfiguratorTypes.ManualLine;
+			oLineItem.ConfiguratorType = ConfiguratorTypes.ManualLineType;
 			oLineItem.ConfiguratorID = this.gConfiguratorID;
 			oLineItem.LineItemOrder = 1;
 			oLineItem.LineLevel = 0;
@@ -1038,7 +1038,7 @@ namespace ZALDETIA.ManualLineConfigurator.UI
 				else
 				{
 					// Remove the Manual Line Item record since it is replaced by the clone.
-					clsLineItem realManualLineChildLI = lineItems.Find(delegate(clsLineItem i) { return i.ConfiguratorType == ConfiguratorTypes.ManualLine; } );
+					clsLineItem realManualLineChildLI = lineItems.Find(delegate(clsLineItem i) { return i.ConfiguratorType == ConfiguratorTypes.ManualLineType; } );
 					if (realManualLineChildLI != null)
 					{
 						lineItems.Remove(realManualLineChildLI);

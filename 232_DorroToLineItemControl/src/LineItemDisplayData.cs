@@ -1174,7 +1174,7 @@ namespace DorroTo.LineItemControl
                     {
 						toReturn = false;
 					}
-					else if (LineItem.ConfiguratorType == ConfiguratorTypes.DynamicKit && LineItem.CreatedByInternalUser && !SharedResources.Settings.AppObject.User.Manufacturer || LineItem.Canceled == CanceledStatus.Yes)
+					else if (LineItem.ConfiguratorType == ConfiguratorTypes.DynamicKit && LineItem.CreatedByInternalUser && !SharedResources.Settings.AppObject.User.Manufacturer || LineItem.Canceled == CanceledStatus.True)
 					{
 						toReturn = false;
 					}
@@ -1200,7 +1200,7 @@ namespace DorroTo.LineItemControl
 							// Don't allow this if any child is canceled, deleted or internally created
 							foreach (clsLineItem oLI in LineItemMaster.LineItems)
 							{
-								if (oLI.Canceled == CanceledStatus.Yes || oLI.Deleted ||
+								if (oLI.Canceled == CanceledStatus.True || oLI.Deleted ||
 									(oLI.ConfiguratorType == ConfiguratorTypes.DynamicKit && oLI.CreatedByInternalUser && !SharedResources.Settings.AppObject.User.Manufacturer))
 								{
 									toReturn = false;
@@ -1220,7 +1220,7 @@ namespace DorroTo.LineItemControl
 
 						// Don't allow this if it is locked, deleted, canceled or a label sheet
 						if ((allowEditOhwWithStatus && !SharedResources.Settings.AppObject.AppConfig.EnableLineItemZeroQtyCancel && !LineItemMaster.IsDealerVendorLine) ||
-							 this.LineItem.Deleted || LineItem.Canceled == CanceledStatus.Yes ||
+							 this.LineItem.Deleted || LineItem.Canceled == CanceledStatus.True ||
 							 LineItem.ConfiguratorType == ConfiguratorTypes.LabelSheet)
 						{
 							toReturn = false;

@@ -682,7 +682,7 @@ namespace ZALDETIA.ApplicationConfiguration
         {
             string lineType = DevelopmentFundDiscountPricingSettings.TranslateToDisplayType(lineItem);
 
-            if (lineItem.Canceled == CanceledStatus.NotCanceled &&
+            if (lineItem.Canceled == CanceledStatus.False &&
                 lineItem.Deleted == false &&
                 lineItem.Number != 0 &&
                 (lineItem.POLineItem.Shippable || lineItem.Number == -1) &&

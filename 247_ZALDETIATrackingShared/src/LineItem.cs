@@ -70,7 +70,7 @@ namespace ZALDETIA.TrackingShared
 			m_iManufacturingStatus = 0;
 			m_Rework = false;
 			m_gConfiguratorID = Guid.Empty;
-			m_ConfiguratorType = ConfiguratorTypes.undefined;
+			m_ConfiguratorType = ConfiguratorTypes.NoConfigurator;
             m_fInvoicedQuantity = 0;
             m_PKVersion = 0;
             m_BOMPKVersion = 0;

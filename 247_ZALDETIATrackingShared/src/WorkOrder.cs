@@ -366,7 +366,7 @@ namespace ZALDETIA.TrackingShared
             // New work orders start as Unscheduled, whereas SalesOrder starts its
             // ManufacturingStatus at Unknown.
             m_eStatus = ScheduledStatus.Unscheduled;
-            m_eConfiguratorType = ConfiguratorTypes.undefined;
+            m_eConfiguratorType = ConfiguratorTypes.NoConfigurator;
             m_bRushOrder = false;
             m_sDescription = null;
             m_iQuantity = 0;

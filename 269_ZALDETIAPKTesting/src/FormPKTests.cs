@@ -611,7 +611,7 @@ namespace ZALDETIA.PKTesting
 				this.btnCoverageMap.Visible = true;
 				// The coverage map stays visible but disabled when the group has a defined
 				// configurator class or type.
-				if (group.ConfiguratorClass != ConfiguratorClasses.Undefined || group.ConfiguratorType != ConfiguratorTypes.undefined)
+				if (group.ConfiguratorClass != ConfiguratorClasses.Undefined || group.ConfiguratorType != ConfiguratorTypes.NoConfigurator)
 				{
 					this.btnCoverageMap.Enabled = false;
 					this.btnCoverageMap.ToolTipText = PKTestingResources.Strings.TestCaseConfiguratorTypeDoesNotMatch;

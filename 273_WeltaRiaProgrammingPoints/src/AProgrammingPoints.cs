@@ -1150,7 +1150,7 @@ namespace WeltaRia.ProgrammingPoints
 
 			ConfiguratorTypes configuratorType = (ConfiguratorTypes)oCS.ConfiguratorType;
 
-			bool bTraditionalDealerConfigurator = configuratorType == ConfiguratorTypes.PaardPlus;
+			bool bTraditionalDealerConfigurator = configuratorType == ConfiguratorTypes.WindowAndDoor;
 
 			if (!bTraditionalDealerConfigurator &&
 					oAppObject.AppConfig.ForceUpdatePKForNonPPConfigurator)
@@ -1643,12 +1643,12 @@ namespace WeltaRia.ProgrammingPoints
 			// lines for manufacturer verification, then stop type, then an explicit line colour,
 			// then user-entered parts or line errors. Visibility is decided independently
 			// afterwards.
-			if (oSelectedLI.Canceled == CanceledStatus.Yes)
+			if (oSelectedLI.Canceled == CanceledStatus.True)
 			{
 				Style.BackColor = System.Drawing.Color.LightGray;
 			}
 			else if (oAppObject.User.Manufacturer &&
-							oQuote.Status == QuoteStatus.Verification &&
+							oQuote.Status == QuoteStatus.PendingVerification &&
 							oQuote.QuoteVerificationStatus != QuoteVerificationStatuses.Verified &&
 							oQuote.FirstOrderDate != DateTime.MinValue &&
 							oSelectedLIM.QuoteVerificationStatus != QuoteVerificationStatuses.Verified)
@@ -2924,7 +2924,7 @@ namespace WeltaRia.ProgrammingPoints
 								// Deleted and canceled lines are excluded; child lines of an
 								// included line are summed through
 								// LineItemTotalDealerExtendedPriceSum.
-								if (!li.Deleted && li.Canceled != CanceledStatus.Yes)
+								if (!li.Deleted && li.Canceled != CanceledStatus.True)
 								{
 									subTotal += LineItemTotalDealerExtendedPriceSum(li);
 								}
@@ -3265,7 +3265,7 @@ namespace WeltaRia.ProgrammingPoints
 		/// </summary>
 		private void SetContractAdjustedQuantityForParentLI(clsLineItem parentLI, clsLineItem childLI)
 		{
-			if (childLI.Canceled == CanceledStatus.Yes)
+			if (childLI.Canceled == CanceledStatus.True)
 			{
 				// Subtracting a negated quantity adds it, so a canceled child of quantity 3 raises
 				// the parent's adjusted quantity by 3.
@@ -4422,9 +4422,9 @@ namespace WeltaRia.ProgrammingPoints
 							(parameters.Quote.Status == QuoteStatus.Ordered ||
 									(parameters.AppObject.DataAccess.GetQuoteBookDate(parameters.Quote.QuotationID) != DateTime.MinValue))) ||
 					(parameters.AppObject.AppConfig.EnableQuoteVerificationQueue &&
-							parameters.Quote.Status == QuoteStatus.Verification) ||
+							parameters.Quote.Status == QuoteStatus.PendingVerification) ||
 					(parameters.AppObject.AppConfig.DisableResaveOrderedQuote &&
-							parameters.Quote.Status == QuoteStatus.OrderManufacturer) ||
+							parameters.Quote.Status == QuoteStatus.Ordered) ||
 					(parameters.AppObject.AppConfig.DisableReSaveOrderHeldQuote &&
 							parameters.Quote.Status == QuoteStatus.OrderHeld))
 			{
@@ -4666,7 +4666,7 @@ namespace WeltaRia.ProgrammingPoints
 
 		/// <summary>
 		/// A line's lead times are stale when its last product-knowledge change predates the local
-		/// lead-time table's last sync. Empty, fully canceled or deleted, and non-PaardPlus lines
+		/// lead-time table's last sync. Empty, fully canceled or deleted, and lines with no window and door configuration
 		/// never are.
 		/// </summary>
 		public virtual bool CheckIfLeadTimesOutOfDateForLine(clsLineItemMaster oLIM, DateTime localLeadTimesLastModified, clsQuotation quote, clsApplicationObject appObject)
@@ -4681,7 +4681,7 @@ namespace WeltaRia.ProgrammingPoints
 				return false;
 			}
 
-			if (oLIM.ConfiguratorTypeCount(ConfiguratorTypes.PaardPlus) == 0)
+			if (oLIM.ConfiguratorTypeCount(ConfiguratorTypes.WindowAndDoor) == 0)
 			{
 				return false;
 			}
@@ -4707,7 +4707,7 @@ namespace WeltaRia.ProgrammingPoints
 					param.AppObject.User.ValidateSecurity("OrderStartWorkflow"))
 			{
 				// Show BuyF status
-				results.QuoteStatus = QuoteStatus.OrderManufacturer.ToString();
+				results.QuoteStatus = QuoteStatus.Ordered.ToString();
 			}
 			else if (param.Quote.Status == QuoteStatus.Active)
 			{
@@ -4715,7 +4715,7 @@ namespace WeltaRia.ProgrammingPoints
 			}
 			else
 			{
-				if (param.AppObject.AppConfig.ShowAggregateQuoteStatuses && param.Quote.Status == QuoteStatus.OrderManufacturer &&
+				if (param.AppObject.AppConfig.ShowAggregateQuoteStatuses && param.Quote.Status == QuoteStatus.Ordered &&
 						(param.Quote.ManufacturingStatus == ScheduledStatus.Scheduled ||
 						param.Quote.ManufacturingStatus == ScheduledStatus.InProduction ||
 						param.Quote.ManufacturingStatus == ScheduledStatus.Completed))
@@ -5040,7 +5040,7 @@ namespace WeltaRia.ProgrammingPoints
 			{
 				if (li.IsSpecialOrderUnit(oAppObject.AppConfig.GenerateWorkflowTasksForLineItemChildLines) &&
 						li.IsSpecialOrderApproved(oAppObject.AppConfig.GenerateWorkflowTasksForLineItemChildLines) &&
-						!li.Deleted && li.Canceled != CanceledStatus.Yes)
+						!li.Deleted && li.Canceled != CanceledStatus.True)
 				{
 					engineered = true;
 				}

@@ -155,7 +155,7 @@ namespace WeltaRia.ProgrammingPoints
                     // See if the SKU is changed for one of the line items or that one of the ClientStockUnits for the line items has gone out of date.
                     foreach (clsLineItem li in lim.LineItems)
                     {
-                        if (!AnySKUOutOfDate && li.Canceled == CanceledStatus.NotCanceled && li.ClientSKU != null)
+                        if (!AnySKUOutOfDate && li.Canceled == CanceledStatus.False && li.ClientSKU != null)
                         {
                             if (li.ClientSKUVersion < li.ClientSKU.Version)
                             {
@@ -191,7 +191,7 @@ namespace WeltaRia.ProgrammingPoints
                     // Only the configurator whose ID matches this line counts, and the order of
                     // the branches decides which rule applies to it.
                     if (cs.ConfiguratorID == ConfiguratorID
-                        && cs.ConfiguratorType == (int)ConfiguratorTypes.Default)
+                        && cs.ConfiguratorType == (int)ConfiguratorTypes.WindowAndDoor)
                     {
                         if (AProgrammingPoints.NewCentralizedProductFilterRuleVersionForBrand(AppObject, lim, Quote.ClientID))
                         {

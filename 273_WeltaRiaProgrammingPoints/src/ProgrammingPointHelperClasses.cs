@@ -193,7 +193,7 @@ namespace WeltaRia.ProgrammingPoints
 
                     // On failure the failed list is shown and the whole-quote flag is cleared, so
                     // the method then returns false.
-                    if (!quoteUncancelParams.CancelQuoteInfo.ProcessLinesFunction(Quote.QuotationID, CanceledStatus.NotCanceled,
+                    if (!quoteUncancelParams.CancelQuoteInfo.ProcessLinesFunction(Quote.QuotationID, CanceledStatus.False,
                         quoteUncancelParams.UncancellableLines, out LIMsUncancelled, out LIMsFailedToUncancel))
                     {
                         // Reset so the second list is also comma-joined from its first entry.
@@ -224,7 +224,7 @@ namespace WeltaRia.ProgrammingPoints
                     if (LIMsUncancelled != null &&
                     LIMsUncancelled.Count > 0)
                     {
-                        Quote.Cancled = CanceledStatus.NotCanceled;
+                        Quote.Cancled = CanceledStatus.False;
                     }
                 }
             }
@@ -290,7 +290,7 @@ namespace WeltaRia.ProgrammingPoints
             {
                 // The word shown is chosen from Quote.Status here, whereas uncancel chooses it
                 // from the first order date.
-                sbMessage.Append(AProgrammingPointsResources.Strings.AreYouSureYouWantToCancel + (Quote.Status == QuoteStatus.Order ? AProgrammingPointsResources.Strings.Order : AProgrammingPointsResources.Strings.Quote) + " ");
+                sbMessage.Append(AProgrammingPointsResources.Strings.AreYouSureYouWantToCancel + (Quote.Status == QuoteStatus.Ordered ? AProgrammingPointsResources.Strings.Order : AProgrammingPointsResources.Strings.Quote) + " ");
                 sbMessage.Append(Quotenumber);
                 sbMessage.Append("?");
             }
@@ -306,7 +306,7 @@ namespace WeltaRia.ProgrammingPoints
                     List<clsLineItemMaster> LIMsFailedToCancel;
                     // On failure the failed lines are listed and the whole-quote flag is cleared,
                     // so the quote stays uncancelled.
-                    if (!quoteCancelParams.CancelQuoteInfo.ProcessLinesFunction(Quote.QuotationID, CanceledStatus.Canceled,
+                    if (!quoteCancelParams.CancelQuoteInfo.ProcessLinesFunction(Quote.QuotationID, CanceledStatus.True,
                         quoteCancelParams.CancellableLines, out LIMsCancelled, out LIMsFailedToCancel))
                     {
                         tmpFirstItem = false;
@@ -344,7 +344,7 @@ namespace WeltaRia.ProgrammingPoints
                 // and blocks marking the quote.
                 if (quoteCancelParams.CancelEntireQuote)
                 {
-                    Quote.Cancled = CanceledStatus.Canceled;
+                    Quote.Cancled = CanceledStatus.True;
                 }
             }
             else

@@ -12,8 +12,8 @@ namespace WeltaRia.ProgrammingPoints
             : base(appObject, quote)
         {
             ParentControl = parentControl;
-            // Starts as Dirty so the quote is treated as changed unless the hook says otherwise.
-            QuoteDirtyStatus = DirtyStatus.Dirty;
+            // Starts as Heavy (dirty) so the quote is treated as changed unless the hook says otherwise.
+            QuoteDirtyStatus = DirtyStatus.Heavy;
         }
 
         public System.Windows.Forms.Control ParentControl { get; set; }

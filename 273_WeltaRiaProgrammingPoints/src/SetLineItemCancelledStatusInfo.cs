@@ -15,8 +15,8 @@ namespace WeltaRia.ProgrammingPoints
             CurrentQuote = null;
             ParentQuote = null;
             AffectedLineItemMaster = null;
-            // Uncancel is the default status until the caller sets a different one.
-            NewCancelledStatus = CanceledStatus.Uncancel;
+            // False (not canceled) is the default status until the caller sets a different one.
+            NewCancelledStatus = CanceledStatus.False;
         }
 
         public clsQuotation CurrentQuote { get; set; }

@@ -39,7 +39,7 @@ namespace Suite.Tests
         {
             var data = new Mock<IDataAccess>();
             data.Setup(d => d.OutputErrors).Returns(new OutputErrorList { new OutputError() });
-            var sold = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.Order_sold };
+            var sold = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.Ordered };
             var open = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.NewQuote };
 
             QuoteManager.HandleOutputErrorsAfterSave(sold, data.Object, true);

@@ -31,7 +31,7 @@ namespace Suite.Tests
         public void LoadingMoreThanTheGroupHoldsIsRefused()
         {
             var group = new WorkOrderGroup { Quantity = 5, QuantityLoaded = 2 };
-            group.WorkOrders.Add(new WorkOrder { ConfiguratorType = ConfiguratorTypes.Manual, WorkOrderQty = 5 });
+            group.WorkOrders.Add(new WorkOrder { ConfiguratorType = ConfiguratorTypes.ManualLineType, WorkOrderQty = 5 });
             using (Timer closer = CloseDialogs())
             using (var form = new AddQuantityLoaded())
             {

@@ -137,9 +137,9 @@ namespace Suite.Tests
         {
             var data = new ShipmentData();
             var shipment = new Shipment { ID = 7, ShipmentNumber = 7, Name = "North" };
-            var group = new WorkOrderGroup { ID = Guid.NewGuid(), ShipmentID = 7, Quantity = 5, ConfiguratorTypes = ZALDETIA.CommonLibrary.ConfiguratorTypes.Standard };
-            group.WorkOrders.Add(new WorkOrder { WorkOrderID = 1, ConfiguratorType = ZALDETIA.CommonLibrary.ConfiguratorTypes.Standard, WorkOrderQty = 2 });
-            group.WorkOrders.Add(new WorkOrder { WorkOrderID = 2, ConfiguratorType = ZALDETIA.CommonLibrary.ConfiguratorTypes.Standard, WorkOrderQty = 3 });
+            var group = new WorkOrderGroup { ID = Guid.NewGuid(), ShipmentID = 7, Quantity = 5, ConfiguratorTypes = ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor };
+            group.WorkOrders.Add(new WorkOrder { WorkOrderID = 1, ConfiguratorType = ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor, WorkOrderQty = 2 });
+            group.WorkOrders.Add(new WorkOrder { WorkOrderID = 2, ConfiguratorType = ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor, WorkOrderQty = 3 });
             shipment.WorkOrderGroups.Add(group);
             var user = new ZALDETIA.User.clsUser { SecurityXML = "<Security><MPShpLoadQty value='true'/></Security>" };
             Timer loader = new Timer { Interval = 100 };

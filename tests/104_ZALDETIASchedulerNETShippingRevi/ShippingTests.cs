@@ -37,9 +37,9 @@ namespace Suite.Tests
         public void LoadQuantityOffersTheUnloadedOrders()
         {
             var group = new WorkOrderGroup();
-            group.WorkOrders.Add(new WorkOrder { ConfiguratorType = ConfiguratorTypes.Standard, WorkOrderQty = 2 });
-            group.WorkOrders.Add(new WorkOrder { ConfiguratorType = ConfiguratorTypes.Standard, WorkOrderQty = 4, IsLoaded = true });
-            group.WorkOrders.Add(new WorkOrder { ConfiguratorType = ConfiguratorTypes.Standard, WorkOrderQty = 3 });
+            group.WorkOrders.Add(new WorkOrder { ConfiguratorType = ConfiguratorTypes.WindowAndDoor, WorkOrderQty = 2 });
+            group.WorkOrders.Add(new WorkOrder { ConfiguratorType = ConfiguratorTypes.WindowAndDoor, WorkOrderQty = 4, IsLoaded = true });
+            group.WorkOrders.Add(new WorkOrder { ConfiguratorType = ConfiguratorTypes.WindowAndDoor, WorkOrderQty = 3 });
             using (var form = new AddQuantityLoaded())
             {
                 form.Initialize(group);

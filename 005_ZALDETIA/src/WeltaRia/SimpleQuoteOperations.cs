@@ -386,7 +386,7 @@ namespace WeltaRia{
 				if(temporarySave)
 					ldb = LocalQuoteDirtyBit.ForceDirtyBit;
                 else if(dirty){
-					ldb = LocalQuoteDirtyBit.ContentDirty;
+					ldb = LocalQuoteDirtyBit.UploadToServer;
 				}
 				rc = m_oAppObject.LocalDataAccess.AddSmartQuote(quote, quote.PIT.gUserID, deleteMissingLines, ldb);
 				QuoteManager.HandleOutputErrorsAfterSave(quote, m_oAppObject.LocalDataAccess, suppressUI);

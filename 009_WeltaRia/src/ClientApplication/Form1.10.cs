@@ -85,7 +85,7 @@ namespace WeltaRia.ClientApplication
 
 				oTempNewQuote.eCurrentQuoteSource = CurrentQuoteSource.Opening;
 				oTempNewQuote.QuoteOpenAsDirty = QuoteOpenAsDirty;
-				oTempNewQuote.eIsDirty = DirtyStatus.Clean;
+				oTempNewQuote.eIsDirty = DirtyStatus.None;
 				oTempNewQuote.eOpenedLockStatus = OpenedLockStatus.Closed;
 
 				// Form_LoadQuote replaces oCurrentOpenQuote through the out parameter. The
@@ -334,7 +334,7 @@ namespace WeltaRia.ClientApplication
 								// found above, and the quote is then marked dirty so the user is
 								// asked to save.
 								PerformUpdateLineItems(oTempNewQuote.oCurrentOpenQuote, true, false, true, true, false, false, false, null, System.Globalization.CultureInfo.InvariantCulture.LCID);
-								oTempNewQuote.eIsDirty = DirtyStatus.Dirty;
+								oTempNewQuote.eIsDirty = DirtyStatus.Heavy;
 							}
 						}
 
@@ -438,7 +438,7 @@ namespace WeltaRia.ClientApplication
 					{
 						// A failed price-book check marks the quote dirty and stores the change in
 						// m_oCQ. Lines are repriced only when the book number actually changed.
-						oTempNewQuote.eIsDirty = DirtyStatus.Dirty;
+						oTempNewQuote.eIsDirty = DirtyStatus.Heavy;
 						m_oCQ[oTempNewQuote.oCurrentOpenQuote.QuotationID] = oTempNewQuote;
 						if (iOriginalPriceBook != oTempNewQuote.oCurrentOpenQuote.PriceBook)
 						{
@@ -497,7 +497,7 @@ namespace WeltaRia.ClientApplication
 					bool bPricingUpdated = false;
 
 					// update margin - this will update the listprice if the codes change
-					if (oTempNewQuote.eIsDirty == DirtyStatus.Clean
+					if (oTempNewQuote.eIsDirty == DirtyStatus.None
 						&& AppObject.AppConfig.ForcePricingUpdateWhenOpeningQuote)
 					{
 						for (int iMaster = 0; iMaster < oTempNewQuote.oCurrentOpenQuote.LineItemMasters.Count; iMaster++)
@@ -777,7 +777,7 @@ namespace WeltaRia.ClientApplication
 									//this is dealing with the vendor quote we've modified locally
 									//we need to set it dirty since we pushed information back into the DVQ
 									CurrentQuote oQuoteTemp = m_oCQ[oQuote.QuotationID];
-									oQuoteTemp.eIsDirty = DirtyStatus.Dirty;
+									oQuoteTemp.eIsDirty = DirtyStatus.Heavy;
 									m_oCQ[oQuote.QuotationID] = oQuoteTemp;
 								}
 							}

@@ -180,7 +180,7 @@ namespace WeltaRia.ClientApplication
                             m_oQuoteControl.AcquireDirtyData(Quote.QuotationID);
                         }
 
-                        if (m_oQuoteBusinessLogic.ValidQuote(Quote, QuoteStatus.SavedToServer, this)
+                        if (m_oQuoteBusinessLogic.ValidQuote(Quote, QuoteStatus.SaveToServer, this)
                             && AppObject.RemoteDataAccess.HaveServerConnection(AppObject.AppConfig.SecureService)
                             )
                         {

@@ -67,7 +67,7 @@ namespace WeltaRia.ClientApplication
                 // dirty. A failed check stops the save before any programming point or server call
                 // runs.
                 if (AppObject.User.ValidateSecurity("ConsistencyCheckSave") && !secondaryPass && !SkipConsistencyCheckOnSendToSVS && 
-                    (CQ.eIsDirty != ZALDETIA.CommonLibrary.Quotation.DirtyStatus.CLEAN || CQ.QuoteOpenAsDirty) && !CheckConsistency(Quote, false))
+                    (CQ.eIsDirty != ZALDETIA.CommonLibrary.Quotation.DirtyStatus.None || CQ.QuoteOpenAsDirty) && !CheckConsistency(Quote, false))
                 {
                     return false;
                 }
@@ -80,7 +80,7 @@ namespace WeltaRia.ClientApplication
 
 
             // Restart the order process for held orders the user is allowed to edit
-            if (Quote.Status == QuoteStatus.HELD_ORDER
+            if (Quote.Status == QuoteStatus.OrderHeld
                 && AppObject.AppConfig.RestartOrderProcessOnHeldReorder
                 && AppObject.User.ValidateSecurity("CanEditHeldOrders"))
             {
@@ -170,7 +170,7 @@ namespace WeltaRia.ClientApplication
             }
 
             //ascii validation
-            if (m_oQuoteBusinessLogic.ValidQuote(Quote, QuoteStatus.QUOTE_TEMPLATE, this))
+            if (m_oQuoteBusinessLogic.ValidQuote(Quote, QuoteStatus.QuoteTemplate, this))
             {
                 //verify certified status and lockout if needed:
                 bool cknc = !fIsManufacturer && !AppObject.AppConfig.AllowExternalCanEditQuoteWithoutRecertifying || !AppObject.User.ValidateSecurity("CanEditQuoteWithoutRecertifying");
@@ -208,7 +208,7 @@ namespace WeltaRia.ClientApplication
                         //if a quote created before they ship it cloned then reordered by the same salesrep
                         //in combination with some other admin settings clients could have two outstanding copies
                         //of the same order.  This block of settings prevents the problem.
-                        if ((AppObject.AppConfig.DisableResaveOrderedQuote || Quote.ForceReorderFromVendor) & CheckReOrder &Quote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Order && //has to be order anyways.. 
+                        if ((AppObject.AppConfig.DisableResaveOrderedQuote || Quote.ForceReorderFromVendor) & CheckReOrder &Quote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Ordered && //has to be order anyways.. 
                             AppObject.User.ValidateSecurity("ReOrderQuote"))
                         {
                             CommonLibrary.ZALDETIABox.Show
@@ -216,14 +216,14 @@ namespace WeltaRia.ClientApplication
                                                        AppObject.AppConfig.SystemNameRetailQuoteSingularCaps, Quote.QuoteNumber), CenterpointResources.Strings.Error);
                             answer = DialogResult.No;
                         }
-                        else if (AppObject.AppConfig.DisableReSaveOrderHeldQuote & CheckReOrder && Quote.Status == QuoteStatus.HELD_ORDER)
+                        else if (AppObject.AppConfig.DisableReSaveOrderHeldQuote & CheckReOrder && Quote.Status == QuoteStatus.OrderHeld)
                         {
                             CommonLibrary.ZALDETIABox.Show
                                         (string.Format(CenterpointResources.Strings.CannotBeSavedItHasBeenHeldAndMustBeReordered,
                                                        AppObject.AppConfig.SystemNameRetailQuoteSingularCaps, Quote.QuoteNumber), CenterpointResources.Strings.Error);
                             answer = DialogResult.No;
                         }
-                        else if (CheckReOrder && Quote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Order && AppObject.User.ValidateSecurity("ReOrderQuote"))
+                        else if (CheckReOrder && Quote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Ordered && AppObject.User.ValidateSecurity("ReOrderQuote"))
                         {
                             answer = CommonLibrary.ZALDETIABox.Show(CenterpointResources.Strings.AreYouSureYouWantToSaveThisOrderForQuote + Quote.QuoteNumber + CenterpointResources.Strings.ChangesWillNotTakeEffectUnlessTheOrderIsExplicitlyReordered, CenterpointResources.Strings.Warning, MessageBoxButtons.YesNo, System.Drawing.SystemIcons.Warning);
                         }
@@ -307,7 +307,7 @@ namespace WeltaRia.ClientApplication
                             //=================
                             //INSERT THE START/STOP TIMES INTO THE DATABASE
                             //=================
-                            AppObject.InsertPerformanceRecordTimed(mydate, DateTime.Now, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.QuoteSave, (AppObject.User.Manufacturer == false), ConfiguratorTypes.None);
+                            AppObject.InsertPerformanceRecordTimed(mydate, DateTime.Now, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.QuoteSave, (AppObject.User.Manufacturer == false), ConfiguratorTypes.NoConfigurator);
 
                             // The server step is for external users only. A failed server save
                             // returns false after the local save has already happened, so the
@@ -381,7 +381,7 @@ namespace WeltaRia.ClientApplication
                                     // The quote is marked clean only when Form_SaveQuote
                                     // succeeded. The struct copy is written back to m_oCQ because
                                     // CQ is a local value.
-                                    CQ.eIsDirty = DirtyStatus.CLEAN;
+                                    CQ.eIsDirty = DirtyStatus.None;
                                     CQ.QuoteOpenAsDirty = false;
                                 }
                                 m_oCQ[Quote.QuotationID] = CQ;
@@ -504,7 +504,7 @@ namespace WeltaRia.ClientApplication
 
 
         /// <summary>
-        /// Returns true only for a quote open in a tab whose status is not CLEAN. A quote that is
+        /// Returns true only for a quote open in a tab whose dirty status is not None. A quote that is
         /// not open is never reported as dirty.
         /// </summary>
         private bool CheckDirtyQuote(Guid gQuoteID)
@@ -512,7 +512,7 @@ namespace WeltaRia.ClientApplication
             bool isdirty = false;
             if (m_oCQ.ContainsKey(gQuoteID))
             {
-                if ((m_oCQ[gQuoteID].eIsDirty != DirtyStatus.CLEAN))
+                if ((m_oCQ[gQuoteID].eIsDirty != DirtyStatus.None))
                 {
                     isdirty = true;
                 }

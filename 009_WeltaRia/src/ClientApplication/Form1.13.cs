@@ -55,14 +55,14 @@ namespace WeltaRia.ClientApplication
 
                 // The programming point can preset SaveMode. Save, Discard, Cancel and SendQuote
                 // all stand in for the user's answer, so no dialog is shown for them.
-                BeforeCloseQuoteInfo ppBeforeCloseQuoteInfo = new BeforeCloseQuoteInfo(this.AppObject, oSQuote.oCurrentOpenQuote, oSQuote.eIsDirty != DirtyStatus.NotDirty, oSQuote.eOpenedLockStatus == OpenedLockStatus.Read, this.m_oCQ.Count, bReOpeningCurrentQuote, bSaveAsWorkflow);
+                BeforeCloseQuoteInfo ppBeforeCloseQuoteInfo = new BeforeCloseQuoteInfo(this.AppObject, oSQuote.oCurrentOpenQuote, oSQuote.eIsDirty != DirtyStatus.None, oSQuote.eOpenedLockStatus == OpenedLockStatus.Read, this.m_oCQ.Count, bReOpeningCurrentQuote, bSaveAsWorkflow);
                 m_oProgrammingPoints.BeforeCloseQuote(ppBeforeCloseQuoteInfo);
                 BeforeCloseQuoteSaveMode eMode = ppBeforeCloseQuoteInfo.SaveMode;
 
                 // The reorder prompt applies only to a dirty booked quote that was opened with
                 // more than read access, and only when reordering is enabled and the caller did
                 // not force the close.
-                if ((oSQuote.eOpenedLockStatus != OpenedLockStatus.Read) && (oSQuote.oCurrentOpenQuote.Status == QuoteStatus.Booked) && !fJustDoIt && m_bReOrderEnabled && (oSQuote.eIsDirty != DirtyStatus.NotDirty))
+                if ((oSQuote.eOpenedLockStatus != OpenedLockStatus.Read) && (oSQuote.oCurrentOpenQuote.Status == QuoteStatus.Booked) && !fJustDoIt && m_bReOrderEnabled && (oSQuote.eIsDirty != DirtyStatus.None))
                 {
                     // When saving after booking is disabled, only a quote that started as a PO
                     // still gets the reorder prompt. Other booked quotes fall through to the "you
@@ -119,7 +119,7 @@ namespace WeltaRia.ClientApplication
                 // This is the generic dirty-quote prompt. It runs for an editable, dirty quote
                 // when the reorder path did not already handle it and the caller did not force the
                 // close.
-                if (!bReOrderHandled && (oSQuote.eOpenedLockStatus != OpenedLockStatus.Read) && (oSQuote.eIsDirty != DirtyStatus.NotDirty) && (!fJustDoIt))
+                if (!bReOrderHandled && (oSQuote.eOpenedLockStatus != OpenedLockStatus.Read) && (oSQuote.eIsDirty != DirtyStatus.None) && (!fJustDoIt))
                 {
                     DialogResult dlgAnswer;
                     // A quote that was booked cannot be saved in this configuration. The only
@@ -357,7 +357,7 @@ namespace WeltaRia.ClientApplication
                     oSQuote.oCurrentOpenQuote = null;
                     oQuoteCopy = null;
                     oSQuote.eCurrentQuoteSource = CurrentQuoteSource.Unknown;
-                    oSQuote.eIsDirty = DirtyStatus.NotDirty;
+                    oSQuote.eIsDirty = DirtyStatus.None;
                     oSQuote.eOpenedLockStatus = OpenedLockStatus.Unknown;
                     oSQuote.ParentQuote = null;
                     if (!this.AppObject.VendorMode)
@@ -462,7 +462,7 @@ namespace WeltaRia.ClientApplication
                         // The manufacturer path has already saved, so the quote is marked clean.
                         // Dealer quotes are marked as send-attempted and reloaded so the UI shows
                         // the saved state.
-                        oSQuote.eIsDirty = DirtyStatus.NotDirty;
+                        oSQuote.eIsDirty = DirtyStatus.None;
                         this.projectControl1.UpdateQuote(oSQuote.oCurrentOpenQuote.QuotationID);
                     }
                     else
@@ -685,7 +685,7 @@ namespace WeltaRia.ClientApplication
                                         if (this.fIsManufacturer)
                                         {
                                             if (bOpen)
-                                                oSQuote.eIsDirty = DirtyStatus.NotDirty;
+                                                oSQuote.eIsDirty = DirtyStatus.None;
                                             this.projectControl1.UpdateQuote(idQuote);
                                         }
                                         else

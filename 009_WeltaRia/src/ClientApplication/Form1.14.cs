@@ -193,7 +193,7 @@ namespace WeltaRia.ClientApplication
                                                     // Show dealer terms form here...
                                                     if (AppObject.AppConfig.ShowReportWhenCertify)
                                                     {
-                                                        bool allLinesAreNonProcManual = AllLinesOfThisType(Quote, ConfiguratorTypes.ConfiguratorType_Manual);
+                                                        bool allLinesAreNonProcManual = AllLinesOfThisType(Quote, ConfiguratorTypes.ManualLineType);
                                                         if (!allLinesAreNonProcManual)
                                                         {
                                                             DisplayCertifyReport.FormShowReport oReport = new DisplayCertifyReport.FormShowReport(this.Icon, "Certify", AppObject, Quote);
@@ -302,10 +302,10 @@ namespace WeltaRia.ClientApplication
                                                                 if (bThereIsOpenQuote)
                                                                 {
                                                                     // For an open quote the manufacturer path marks it
-                                                                    // Clean, because the quote was already saved before
+                                                                    // None (clean), because the quote was already saved before
                                                                     // the report. The dealer path marks it
                                                                     // NeedsToCalculate and saves again after certify.
-                                                                    cqOpen.eIsDirty = DirtyStatus.Clean;
+                                                                    cqOpen.eIsDirty = DirtyStatus.None;
                                                                 }
 
                                                                 projectControl1.UpdateQuote(Quote.QuotationID);
@@ -319,7 +319,7 @@ namespace WeltaRia.ClientApplication
 
                                                                 Current_SaveQuote(Quote, false, false, false, false, false, false, true, false, false, false, false, QuoteSaveContext.Certify, false);
                                                                 AppObject.LocalDataAccess.ClearQuoteError(Quote.QuotationID);
-                                                                AppObject.LocalDataAccess.UpdateQuoteDirtyBit(Quote.QuotationID, LocalQuoteDirtyBit.QuoteNotDirty);
+                                                                AppObject.LocalDataAccess.UpdateQuoteDirtyBit(Quote.QuotationID, LocalQuoteDirtyBit.None);
                                                             }
 
                                                             PrintAfterSaveOrSubmit(Quote, ReportPrintingContextFlags.CertifyQuote);

@@ -466,7 +466,7 @@ namespace WeltaRia.ClientApplication {
                 }
 
                 if (bQuoteIsCurrent) {
-                    ForceQuoteVerification(oCQ.oCurrentOpenQuote, QuoteStatus.Order, AppObject.User);
+                    ForceQuoteVerification(oCQ.oCurrentOpenQuote, QuoteStatus.Ordered, AppObject.User);
                 }
             }
 
@@ -496,12 +496,12 @@ namespace WeltaRia.ClientApplication {
 
                 if (fIsManufacturer) {
                     if (bQuoteIsCurrent) {
-                        oCQ.eIsDirty = DirtyStatus.Clean;
+                        oCQ.eIsDirty = DirtyStatus.None;
                     }
                     projectControl1.UpdateQuote(Quote.QuotationID);
                 } else {
                     if (bQuoteIsCurrent) {
-                        oCQ.eIsDirty = DirtyStatus.Dirty;
+                        oCQ.eIsDirty = DirtyStatus.Heavy;
                         oCQ.eOpenedLockStatus = OpenedLockStatus.Read; //saving will place it in readonly so we are going to set this manually here
                     }
 
@@ -512,10 +512,10 @@ namespace WeltaRia.ClientApplication {
                     bQuoteSaved = true;
 
                     AppObject.LocalDataAccess.ClearQuoteError(Quote.QuotationID);
-                    AppObject.LocalDataAccess.UpdateQuoteDirtyBit(Quote.QuotationID, LocalQuoteDirtyBit.QuoteClean);
+                    AppObject.LocalDataAccess.UpdateQuoteDirtyBit(Quote.QuotationID, LocalQuoteDirtyBit.None);
 
                     if (bQuoteIsCurrent) {
-                        oCQ.eIsDirty = DirtyStatus.Clean;
+                        oCQ.eIsDirty = DirtyStatus.None;
 
                     }
 
@@ -526,7 +526,7 @@ namespace WeltaRia.ClientApplication {
                 AppObject.LocalDataAccess.SetQuoteBackgroundProcess(Quote.QuotationID, QueueBackgroundProcess.Order, AppObject.User.UserID);
 
                 if (bQuoteIsCurrent) {
-                    oCQ.eIsDirty = DirtyStatus.Clean;
+                    oCQ.eIsDirty = DirtyStatus.None;
                 }
 
 

@@ -241,7 +241,7 @@ namespace WeltaRia.ClientApplication
 			// failed check cancels the print.
 			if (isOpenQuote && !isOrdering && AppObject.User.ValidateSecurity("ConsistencyCheckSave"))
 			{
-				if ((oCQ.eIsDirty != DirtyStatus.CLEAN || oCQ.QuoteOpenAsDirty) && (oQuote.Status != QuoteStatus.Ordered))
+				if ((oCQ.eIsDirty != DirtyStatus.None || oCQ.QuoteOpenAsDirty) && (oQuote.Status != QuoteStatus.Ordered))
 				{
 					if(!this.CheckConsistency(oQuote, false))
 					{
@@ -388,7 +388,7 @@ namespace WeltaRia.ClientApplication
 
 				//If there are unsaved changes, ask the user if they want to save first.
 				if(oQuote != null && m_oCQ.ContainsKey(oQuote.QuotationID) && m_oCQ[oQuote.QuotationID].eOpenedLockStatus != OpenedLockStatus.LostLock 
-					&& m_oCQ[oQuote.QuotationID].eIsDirty != DirtyStatus.CLEAN)
+					&& m_oCQ[oQuote.QuotationID].eIsDirty != DirtyStatus.None)
 				{
 					bool bSaved = false;
 					// Returning false from the prompt cancels the print. A false bSaved with a
@@ -513,7 +513,7 @@ namespace WeltaRia.ClientApplication
 
 					// The recorded time starts before the save prompt, so it includes any time
 					// spent saving.
-					AppObject.InsertPerformanceRecordTimed(dtStartTime, DateTime.Now, oSR.PrintReport ? PerformanceData.TimedInfoOperation.PrintReport : PerformanceData.TimedInfoOperation.FaxReport, true, ConfiguratorTypes.None);
+					AppObject.InsertPerformanceRecordTimed(dtStartTime, DateTime.Now, oSR.PrintReport ? PerformanceData.TimedInfoOperation.PrintReport : PerformanceData.TimedInfoOperation.FaxReport, true, ConfiguratorTypes.NoConfigurator);
 
 					List<SignedDocumentSignature> allSigs = null;
 
@@ -696,7 +696,7 @@ namespace WeltaRia.ClientApplication
 				// Quotes with a lost lock are skipped because they cannot be saved.
 				foreach (var cq in m_oCQ.Values)
 				{
-					if (cq.eOpenedLockStatus != OpenedLockStatus.LostLock && cq.eIsDirty != DirtyStatus.CLEAN)
+					if (cq.eOpenedLockStatus != OpenedLockStatus.LostLock && cq.eIsDirty != DirtyStatus.None)
 					{
 						bDirty = true;
 						break;
@@ -723,7 +723,7 @@ namespace WeltaRia.ClientApplication
 
 						foreach (CurrentQuote cq in oCurrentQuotes)
 						{
-							if (cq.eOpenedLockStatus != OpenedLockStatus.LostLock && cq.eIsDirty != DirtyStatus.CLEAN)
+							if (cq.eOpenedLockStatus != OpenedLockStatus.LostLock && cq.eIsDirty != DirtyStatus.None)
 							{
 								//Don't generate customer reference number for "Print Ready" state.
 								if (!AppObject.User.Manufacturer && !AppObject.AppConfig.RunInRetailMode && AppObject.NetworkIsAvailable)

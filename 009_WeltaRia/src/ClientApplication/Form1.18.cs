@@ -160,7 +160,7 @@ namespace WeltaRia.ClientApplication
                 // The quote counts as dirty if it has unsaved edits or saved-but-unordered
                 // changes. Lines never ordered, or membership in the ordered-with-pending-changes
                 // list, also make it dirty.
-                bool bQuoteIsDirty = oCQt.eIsDirty == DirtyStatus.Dirty ||
+                bool bQuoteIsDirty = oCQt.eIsDirty == DirtyStatus.Heavy ||
                                      oCQt.eIsDirty == DirtyStatus.SavedButUnordered ||
                                      oQuote.HasLinesThatHaveNeverBeenOrdered ||
                                      m_lOrderedQuotesWithSavedButUnOrderedChanges.Contains(oQuote.QuotationID);
@@ -305,7 +305,7 @@ namespace WeltaRia.ClientApplication
                     // quote by ref, so it may replace oCQt.oCurrentOpenQuote before the status
                     // checks further down read it.
                     if (oCQt.oCurrentOpenQuote.Status != QuoteStatus.qsOrderDraft &&
-                        oCQt.oCurrentOpenQuote.Status != QuoteStatus.qsCanceled &&
+                        oCQt.oCurrentOpenQuote.Status != QuoteStatus.Canceled &&
                         ZALDETIA.HelperClasses.QuoteHelper.QuoteIsWarrantyOrder(oCQt.oCurrentOpenQuote) &&
                         m_oQuoteBusinessLogic.SaveQuoteReadOnlyProperties(ref oCQt.oCurrentOpenQuote, this.oQuoteCopy))
                     {
@@ -345,7 +345,7 @@ namespace WeltaRia.ClientApplication
                     this.EnablePrinting(true);
 
                     if (AppObject.AppConfig.DisableReSaveOrderHeldQuote &&
-                        oCQt.oCurrentOpenQuote.Status == QuoteStatus.qsOrderHeld)
+                        oCQt.oCurrentOpenQuote.Status == QuoteStatus.OrderHeld)
                         toolBarButtonSaveQuoteAs.Enabled = false;
                     else
                         toolBarButtonSaveQuoteAs.Enabled = true;
@@ -379,7 +379,7 @@ namespace WeltaRia.ClientApplication
                                 switch (eStatus)
                                 {
                                     case QuoteStatus.qsDraft:
-                                    case QuoteStatus.qsCertified:
+                                    case QuoteStatus.Certified:
                                     case QuoteStatus.qsQuote:
                                         this.toolBarButtonContractBook.Enabled = !oQuote.HasAssessmentLineWithoutConfiguration();
                                         // A draft can become a template only if it is not already
@@ -392,12 +392,12 @@ namespace WeltaRia.ClientApplication
                                         else
                                             toolBarButtonCreateTemplate.Enabled = false;
                                         break;
-                                    case QuoteStatus.qsContracted:
+                                    case QuoteStatus.Contracted:
                                         this.toolBarButtonContractBook.Enabled = AppObject.NetworkIsAvailable;
                                         this.toolBarButtonContractBook.Text = AppObject.AppConfig.BookingButtonName;
                                         this.toolBarButtonContractBook.Image = Properties.Resources.XPBooking;
                                         break;
-                                    case QuoteStatus.qsOrderPending:
+                                    case QuoteStatus.PendingOrder:
                                         // Time from booking to the last server update. Example:
                                         // BookDate 10:00:00 and LastServerUpdate 10:00:45 give 45
                                         // seconds, which is not over the one-minute threshold, so
@@ -458,10 +458,10 @@ namespace WeltaRia.ClientApplication
                             QuoteStatus eStatus = oQuote.Status;
                             switch (eStatus)
                             {
-                                case QuoteStatus.qsOrdered:
+                                case QuoteStatus.Ordered:
                                 case QuoteStatus.qsPartialShipped:
-                                case QuoteStatus.qsShipped:
-                                case QuoteStatus.qsInvoiced:
+                                case QuoteStatus.Shipped:
+                                case QuoteStatus.Invoiced:
                                 case QuoteStatus.qsArchived:
                                     break;
                                 case QuoteStatus.qsDraft:
@@ -486,7 +486,7 @@ namespace WeltaRia.ClientApplication
                                 case QuoteStatus.qsOrderApproval:
                                     this.toolBarButtonSaveQuoteAs.Enabled = false;
                                     break;
-                                case QuoteStatus.qsRejected:
+                                case QuoteStatus.Rejected:
                                     if (this.AppObject.User.ValidateSecurity("leadtime"))
                                         this.toolBarButtonLeadTime.Enabled = true;
                                     break;
@@ -512,7 +512,7 @@ namespace WeltaRia.ClientApplication
                                     if (this.AppObject.User.ValidateSecurity("leadtime"))
                                         this.toolBarButtonLeadTime.Enabled = this.m_bReOrderEnabled;
                                     break;
-                                case QuoteStatus.qsCanceled:
+                                case QuoteStatus.Canceled:
                                     // Save As is blocked only for a quote canceled with no prior
                                     // action taken.
                                     if (oQuote.PreviousCancelledStatus == CanceledStatus.QuotedNoActionTaken

@@ -437,9 +437,9 @@ namespace WeltaRia.ClientApplication
             try
             {
                 // Programming points see every open quote with a flag that is true when its dirty
-                // status is anything other than Clean, and may veto shutdown before any state is
+                // status is anything other than None, and may veto shutdown before any state is
                 // saved.
-                var beforeAppClosingParam = new BeforeApplicationClosingParam(AppObject, m_oCQ.Keys.Select(k => new BeforeApplicationClosingQuoteInfo(k, this.m_oCQ[k].eIsDirty != DirtyStatus.Clean)).ToList());
+                var beforeAppClosingParam = new BeforeApplicationClosingParam(AppObject, m_oCQ.Keys.Select(k => new BeforeApplicationClosingQuoteInfo(k, this.m_oCQ[k].eIsDirty != DirtyStatus.None)).ToList());
                 m_oProgrammingPoints.BeforeApplicationClosing(beforeAppClosingParam);
                 if (beforeAppClosingParam.Cancel)
                 {
@@ -777,7 +777,7 @@ namespace WeltaRia.ClientApplication
                 // certified quotes when the configuration allows certified quotes to update
                 // automatically.
                 if (oQuote.Status == QuoteStatus.OPEN ||
-                    (oQuote.Status == QuoteStatus.CERTIFIED && AppObject.AppConfig.CertifiedQuotesCanAutoUpdatePK) ||
+                    (oQuote.Status == QuoteStatus.Certified && AppObject.AppConfig.CertifiedQuotesCanAutoUpdatePK) ||
                     oQuote.Status == QuoteStatus.ChangedInPostconfiguration)
                 {
                     bool bBump;
@@ -804,7 +804,7 @@ namespace WeltaRia.ClientApplication
                             // ChangedInPostconfiguration quotes.
                             if (bSuccess && oQuote.Status != QuoteStatus.ChangedInPostconfiguration)
                             {
-                                oCQ.eIsDirty = DirtyStatus.Dirty;
+                                oCQ.eIsDirty = DirtyStatus.Heavy;
                             }
                             else if (bAborted)
                             {

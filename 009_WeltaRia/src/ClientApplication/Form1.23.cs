@@ -162,7 +162,7 @@ namespace WeltaRia.ClientApplication
                         if (bRet) {
                             // The dirty flag is set only on a successful update; a cancelled
                             // override-price dialog leaves the quote clean.
-                            oCQ.eIsDirty = DirtyStatus.IsDirty;
+                            oCQ.eIsDirty = DirtyStatus.Heavy;
                         }
                     } else {
                         bRet = true;
@@ -240,7 +240,7 @@ namespace WeltaRia.ClientApplication
                                 // the quote changed in memory, so the per-quote settings must be
                                 // marked dirty for it to be saved.
                                 if (pkUpdatedInsteadOfDownloaded) {
-                                    CurrentQuoteObject.eIsDirty = DirtyStatus.IsDirty;
+                                    CurrentQuoteObject.eIsDirty = DirtyStatus.Heavy;
                                 }
                             }
                         }
@@ -270,7 +270,7 @@ namespace WeltaRia.ClientApplication
                         }
 
                         if (pkUpdatedInsteadOfDownloaded) {
-                            CurrentQuoteObject.eIsDirty = DirtyStatus.IsDirty;
+                            CurrentQuoteObject.eIsDirty = DirtyStatus.Heavy;
                         }
                     }
                 }

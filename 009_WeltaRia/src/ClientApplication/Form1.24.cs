@@ -59,7 +59,7 @@ namespace WeltaRia.ClientApplication {
                     // read-only, whatever the user's rights. This is only checked for quotes in
                     // m_oCQ; any other quote is shown editable.
                     fIsReadOnly = ((oQuote.ReadOnly || m_oCQ[oQuote.QuotationID].eOpenedLockStatus == OpenedLockStatus.CheckedOutByOther) && !AppObject.User.ValidateSecurity("ModifyReadOnlyQuotes"))
-                                  || oQuote.Status == QuoteStatus.Template;
+                                  || oQuote.Status == QuoteStatus.QuoteTemplate;
                 }
                 m_oQuoteControl.DisplayQuote(oQuote.QuotationID, TabToDisplay, m_bOpenFromOrderHoldForm, fIsReadOnly);
             }
@@ -361,7 +361,7 @@ namespace WeltaRia.ClientApplication {
             // "cannot be uncanceled".
             string actionName = "Cancel";
             string actionCompletedName = "Canceled";
-            if (cancelledStatus == CanceledStatus.NotCanceled)
+            if (cancelledStatus == CanceledStatus.False)
             {
                 actionName = "Uncancel";
                 actionCompletedName = "Uncanceled";
@@ -375,7 +375,7 @@ namespace WeltaRia.ClientApplication {
             CurrentQuote oCurrentOpenQuote = m_oCQ[gQuoteID];
             // A quote checked out by another user may still be uncanceled. Canceling it is allowed
             // only for a warranty order that started as a PO and is not unsubmitted.
-            if (oCurrentOpenQuote.eOpenedLockStatus == OpenedLockStatus.CheckedOutByOther && cancelledStatus != CanceledStatus.NotCanceled) //You can uncancel quote even if it's in read only mode
+            if (oCurrentOpenQuote.eOpenedLockStatus == OpenedLockStatus.CheckedOutByOther && cancelledStatus != CanceledStatus.False) //You can uncancel quote even if it's in read only mode
             {
                 if (!(oCurrentOpenQuote.oCurrentOpenQuote.StartedAsPO && oCurrentOpenQuote.oCurrentOpenQuote.Status != QuoteStatus.OrderUnsubmitted && QuoteHelper.QuoteIsWarrantyOrder(oCurrentOpenQuote.oCurrentOpenQuote))) 
                 {
@@ -401,7 +401,7 @@ namespace WeltaRia.ClientApplication {
             // The line callback lets the cancellation logic mark lines on the quote control.
             CancelQuoteInfo info = new CancelQuoteInfo(AppObject, oCurrentQuote, new CancelQuoteInfo.ProcessLines(m_oQuoteControl.SetCancelledStatusForLinesOnQuote));
             bool Cancelled;
-            if (cancelledStatus == CanceledStatus.Canceled)
+            if (cancelledStatus == CanceledStatus.True)
             {
                 QuoteCancellationInputParams infoparams = CancellationHelper.GetQuoteCancellationInfo(info, m_oProgrammingPoints, false);
                 Cancelled = m_oProgrammingPoints.CancelOrder(infoparams);
@@ -414,7 +414,7 @@ namespace WeltaRia.ClientApplication {
             
             bool Ordered = false;
             if (Cancelled) {
-                if (cancelledStatus == CanceledStatus.Canceled) {
+                if (cancelledStatus == CanceledStatus.True) {
                     if (AppObject.AppConfig.EnableQuoteVerificationQueue) {
                         if (m_oCQ[gQuoteID].oCurrentOpenQuote.Status == QuoteStatus.Hold && AppObject.User.Manufacturer) {
                             AppObject.RemoteDataAccessSQL.CancelQuoteVerificationHold(m_oCQ[gQuoteID].oCurrentOpenQuote.QuotationID);
@@ -445,7 +445,7 @@ namespace WeltaRia.ClientApplication {
 
             // The quote is reloaded after an uncancel, or after a cancel that was not ordered when
             // the info asks for a refresh. Its lock is set to checked out by this user first.
-            if ((!Ordered && info.RefreshQuote) || cancelledStatus == CanceledStatus.NotCanceled) {
+            if ((!Ordered && info.RefreshQuote) || cancelledStatus == CanceledStatus.False) {
                 if(m_oCQ.ContainsKey(gQuoteID))
                 {
                     CurrentQuote oCurrentOpenQuote1 = m_oCQ[gQuoteID];
@@ -488,8 +488,8 @@ namespace WeltaRia.ClientApplication {
                         }
                     case QuoteStatus.pendingOrder:
                     case QuoteStatus.PendingPriced:
-                    case QuoteStatus.Order:
-                    case QuoteStatus.OrderHold:
+                    case QuoteStatus.Ordered:
+                    case QuoteStatus.OrderHeld:
                     case QuoteStatus.OrderUnsubmitted:
                     case QuoteStatus.PendingOrder: // Pending
                         DeleteMessage = Strings.ThisQuoteIsCurrentlyPendingYouAreUnableToDeleteThisQuoteAtThisTime;
@@ -584,14 +584,14 @@ namespace WeltaRia.ClientApplication {
             if (m_oCQ.ContainsKey(gQuoteID)) oCurrentOpenQuote = m_oCQ[gQuoteID]; // If it's open then use that information
             else // Otherwise fake it and have it clear
             {
-                oCurrentOpenQuote.eIsDirty = DirtyStatus.Clean;
+                oCurrentOpenQuote.eIsDirty = DirtyStatus.None;
                 oCurrentOpenQuote.eCurrentQuoteSource = CurrentQuoteSource.NotFound;
                 oCurrentOpenQuote.oCurrentOpenQuote = null;
             }
             if (oCurrentOpenQuote.eCurrentQuoteSource != CurrentQuoteSource.NotFound && oCurrentOpenQuote.oCurrentOpenQuote.QuotationID == gQuoteID) {
                 oCurrentOpenQuote.oCurrentOpenQuote.QuoteError = QuoteErrors.None;
                 oCurrentOpenQuote.oCurrentOpenQuote.QuoteErrorMessage = "";
-                if (oCurrentOpenQuote.eIsDirty != DirtyStatus.ReallyReallyDirty) oCurrentOpenQuote.eIsDirty = DirtyStatus.Dirty;
+                if (oCurrentOpenQuote.eIsDirty != DirtyStatus.ReallyReallyDirty) oCurrentOpenQuote.eIsDirty = DirtyStatus.Heavy;
 
             }
 
@@ -602,7 +602,7 @@ namespace WeltaRia.ClientApplication {
                 // When the server already holds a submitted order but the local copy is
                 // unsubmitted and dirty, clearing is refused so local edits are not lost. If the
                 // remote status cannot be read, nothing is cleared.
-                if (oLocalQuoteStatus != QuoteStatus.OrderSubmitted && oRemoteStatus == QuoteStatus.OrderSubmitted && AppObject.LocalDataAccess.GetQuoteDirtyBit(gQuoteID) == (int)LocalQuoteDirtyBit.Dirty) {
+                if (oLocalQuoteStatus != QuoteStatus.OrderSubmitted && oRemoteStatus == QuoteStatus.OrderSubmitted && AppObject.LocalDataAccess.GetQuoteDirtyBit(gQuoteID) == (int)LocalQuoteDirtyBit.UploadToServer) {
                     ZALDETIABox.Show(Strings.ClearErrorQuoteMessage, Strings.ClearError);
                 } else {
                     AppObject.DataAccess.ClearQuoteError(gQuoteID);
@@ -648,14 +648,14 @@ namespace WeltaRia.ClientApplication {
                             CurrentQuote tmpCurrentQuote = m_oCQ[gQuoteID];
                             tmpCurrentQuote.oCurrentOpenQuote.QuoteFlag = oQuoteFlagData.QuoteFlag;
                             tmpCurrentQuote.oCurrentOpenQuote.QuoteFlagMessage = oQuoteFlagData.QuoteFlagMessage;
-                            if (tmpCurrentQuote.eIsDirty != DirtyStatus.ReallyReallyDirty) tmpCurrentQuote.eIsDirty = DirtyStatus.Dirty;
+                            if (tmpCurrentQuote.eIsDirty != DirtyStatus.ReallyReallyDirty) tmpCurrentQuote.eIsDirty = DirtyStatus.Heavy;
                             m_oCQ[gQuoteID] = tmpCurrentQuote;
 
                         } else {
                             // For a closed quote, the flag is written directly. Non-manufacturers
                             // also mark the local copy dirty.
                             AppObject.DataAccess.SetQuoteFlag(gQuoteID, oQuoteFlagData.QuoteFlag, oQuoteFlagData.QuoteFlagMessage);
-                            if (!fIsManufacturer) AppObject.LocalDataAccess.UpdateQuoteDirtyBit(gQuoteID, LocalQuoteDirtyBit.Dirty);
+                            if (!fIsManufacturer) AppObject.LocalDataAccess.UpdateQuoteDirtyBit(gQuoteID, LocalQuoteDirtyBit.UploadToServer);
                         }
 
                         projectControl1.UpdateQuote(gQuoteID);
@@ -678,7 +678,7 @@ namespace WeltaRia.ClientApplication {
             if (oCurrentOpenQuote.eCurrentQuoteSource != CurrentQuoteSource.NotFound && oCurrentOpenQuote.oCurrentOpenQuote.QuotationID == gQuoteID) {
                 oCurrentOpenQuote.oCurrentOpenQuote.QuoteFlag = QuoteFlags.None;
                 oCurrentOpenQuote.oCurrentOpenQuote.QuoteFlagMessage = "";
-                if (oCurrentOpenQuote.eIsDirty != DirtyStatus.ReallyReallyDirty) oCurrentOpenQuote.eIsDirty = DirtyStatus.Dirty;
+                if (oCurrentOpenQuote.eIsDirty != DirtyStatus.ReallyReallyDirty) oCurrentOpenQuote.eIsDirty = DirtyStatus.Heavy;
             }
 
             AppObject.DataAccess.ClearQuoteFlag(gQuoteID);

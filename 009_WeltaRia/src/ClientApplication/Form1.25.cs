@@ -73,7 +73,7 @@ namespace WeltaRia.ClientApplication{
                     {
 
                         mbUpdatePricing = true;
-                        cq2.eIsDirty = DirtyStatus.Dirty;
+                        cq2.eIsDirty = DirtyStatus.Heavy;
                         Form_UpdateTheWorld(cq2.oCurrentOpenQuote);
 
 
@@ -225,7 +225,7 @@ namespace WeltaRia.ClientApplication{
                 // quote is left as it was, apart from the field toggle.
                 if (Success)
                 {
-                    cq2.eIsDirty = DirtyStatus.Dirty;
+                    cq2.eIsDirty = DirtyStatus.Heavy;
                     Form_UpdateTheWorld(cq2.oCurrentOpenQuote);
                     if (m_oQuoteControl.GetExtraPricing(cq2.oCurrentOpenQuote.QuotationID) != null)
                     {
@@ -354,7 +354,7 @@ namespace WeltaRia.ClientApplication{
                                 if (isLegacyQuote == false)
                                 {
                                     mbUpdatePricing = true;
-                                    cq.eIsDirty = DirtyStatus.Dirty;
+                                    cq.eIsDirty = DirtyStatus.Heavy;
                                     // Stores cq back under the same key after marking it dirty, so
                                     // the open-quotes map holds the dirty status.
                                     m_oCQ[gQuoteID] = cq;

@@ -281,7 +281,7 @@ namespace WeltaRia.ClientApplication
 
 								// Copy over templates if they were present on the original quote
 								// and the user has the proper settings turned on
-								if (pQuote.Status == QuoteStatus.Template && (pQuote.ChildQuotes != null) && AppObject.AppConfig.UseQuoteTemplates && AppObject.User.ValidateSecurity("CanCreateTemplates"))
+								if (pQuote.Status == QuoteStatus.QuoteTemplate && (pQuote.ChildQuotes != null) && AppObject.AppConfig.UseQuoteTemplates && AppObject.User.ValidateSecurity("CanCreateTemplates"))
 								{
 									foreach (QuoteRelationShip child in pQuote.ChildQuotes)
 									{
@@ -319,7 +319,7 @@ namespace WeltaRia.ClientApplication
 											// copy's status unchanged and copies no options.
 											if ((dr == DialogResult.OK) || (dr == DialogResult.Ignore))
 											{
-												preNewQuoteFormQuote.Status = QuoteStatus.Template;
+												preNewQuoteFormQuote.Status = QuoteStatus.QuoteTemplate;
 												CopyTemplateOptions(pQuote, preNewQuoteFormQuote, rootParentQuoteId);
 											}
 											// Only the first contract template child triggers

@@ -214,7 +214,7 @@ namespace WeltaRia.ClientApplication
                                     {
                                         // The mark is cleared on the master that holds the line,
                                         // not on the single line item.
-                                        plim.ReturnLIM = ReturnLIMTypes.NotReturn;
+                                        plim.ReturnLIM = ReturnLIMTypes.None;
                                         dirty = true;
                                     }
 
@@ -231,7 +231,7 @@ namespace WeltaRia.ClientApplication
                 if (m_oCQ.ContainsKey(oQRS.ParentID))
                 {
                     oCurrentQuote.oCurrentOpenQuote = oParentQuote;
-                    oCurrentQuote.eIsDirty = DirtyStatus.Dirty;
+                    oCurrentQuote.eIsDirty = DirtyStatus.Heavy;
                     // Remove then Add replaces the map entry; Add alone would throw because the
                     // key is already present.
                     m_oCQ.Remove(oParentQuote.QuotationID);

@@ -697,7 +697,7 @@ namespace WeltaRia.ClientApplication
             {
                 // The consistency check runs only for users with the ConsistencyCheckSave right,
                 // and only when the quote is dirty or was opened dirty.
-                if (oCQ.eIsDirty != ZALDETIA.CommonLibrary.Quotation.DirtyStatus.NotDirty || oCQ.QuoteOpenAsDirty)
+                if (oCQ.eIsDirty != ZALDETIA.CommonLibrary.Quotation.DirtyStatus.None || oCQ.QuoteOpenAsDirty)
                 {
                     bConsistent = CheckConsistency(m_oQuoteControl.CurrentQuote, false);
                 }
@@ -757,7 +757,7 @@ namespace WeltaRia.ClientApplication
 
             if (AppObject.User.ValidateSecurity("ConsistencyCheckSave") && beforeSendQuoteParams != null)
             {
-                if (beforeSendQuoteParams.QuoteDirtyStatus != ZALDETIA.CommonLibrary.Quotation.DirtyStatus.NotDirty || oCQ.QuoteOpenAsDirty)
+                if (beforeSendQuoteParams.QuoteDirtyStatus != ZALDETIA.CommonLibrary.Quotation.DirtyStatus.None || oCQ.QuoteOpenAsDirty)
                 {
                     bConsistent = CheckConsistency(currentQuote, false);
                 }

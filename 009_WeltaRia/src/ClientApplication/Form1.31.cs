@@ -79,7 +79,7 @@ namespace WeltaRia.ClientApplication {
         }
         // Integration runs only for a quote that is saved and not flagged dirty locally; otherwise
         // the user is offered a save instead, and integration does not start.
-        if (m_oCQ[quote.QuotationID].eIsDirty == DirtyStatus.NotDirty && !isLocked) {
+        if (m_oCQ[quote.QuotationID].eIsDirty == DirtyStatus.None && !isLocked) {
           int lockCode = 0;
           ReturnCodes retValue = this.AppObject.RemoteDataAccess.IsQuoteLocked(quote.QuotationID, ref lockCode);
           // The lock code is read only when the call returns this code; on any other return
@@ -419,7 +419,7 @@ namespace WeltaRia.ClientApplication {
 
 
     private void SaveApplicationClosingPerformanceData() {
-      this.AppObject.InsertPerformanceRecordTimed(m_dtAppStartTime, DateTime.Now, TimedInfoOperation.ApplicationCloseTime, true, ConfiguratorTypes.Unknown, false);
+      this.AppObject.InsertPerformanceRecordTimed(m_dtAppStartTime, DateTime.Now, TimedInfoOperation.ApplicationCloseTime, true, ConfiguratorTypes.ErrorCode, false);
 			this.AppObject.SavePKCachePerformanceInformation();
 
       if (th != null) {

@@ -118,7 +118,7 @@ namespace WeltaRia.ClientApplication
             {
                 // The quote is marked dirty before this save, so the save writes it instead of
                 // skipping it. This save happens before DoBooking.
-                oCQ.eIsDirty = DirtyStatus.Dirty;
+                oCQ.eIsDirty = DirtyStatus.Heavy;
                 Current_SaveQuote(oQuoteToSave, false, false, false, false, true, false, false, false, false, false, false, QuoteSaveContext.eNone, false);
                 if (oBooker.DoBooking(oQuoteToSave))
                 {
@@ -127,7 +127,7 @@ namespace WeltaRia.ClientApplication
                     {
                         //if we had the project already loaded on the client, that would work.  But this just closed / reopened.  So its not available.  
                         // what is available is the project control - so lets' make it go request it.
-                        oCQ.eIsDirty = DirtyStatus.NotDirty;
+                        oCQ.eIsDirty = DirtyStatus.None;
                         // The changed CurrentQuote is written back to the dictionary, then the
                         // project control reloads the quote by its ID.
                         m_oCQ[oQuote.QuotationID] = oCQ;
@@ -138,7 +138,7 @@ namespace WeltaRia.ClientApplication
                         // When booking an order, the quote gets treated like it is no longer in the package. All of the line items and pricing will be hidden.
                         // When we save the quote in this case, we want to reset the dirty bit to 2, because we edited the line items and the were set to 1 
                         // when we called the CLOSE QUOTE from the PF code. Then, don't save normally to the server, Mute the WCF call.
-                        oCQ.eIsDirty = DirtyStatus.Dirty;
+                        oCQ.eIsDirty = DirtyStatus.Heavy;
                         m_oCQ[oQuote.QuotationID] = oCQ;
 
                         //hack dirty bit in close, so save on book will save

@@ -120,7 +120,7 @@ namespace WeltaRia.ClientApplication
             {
                 // the submit order never gets the quote information if we dont do it this way.
                 CurrentQuote cQ = m_oCQ[oChildQuote.QuotationID];
-                cQ.eIsDirty = DirtyStatus.eDirty;
+                cQ.eIsDirty = DirtyStatus.Heavy;
                 m_oCQ.Remove(oChildQuote.QuotationID);
                 m_oCQ.Add(oChildQuote.QuotationID, cQ);
             }

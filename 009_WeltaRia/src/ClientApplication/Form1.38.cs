@@ -323,7 +323,7 @@ namespace WeltaRia.ClientApplication
             {
                 this.AppObject.InsertPerformanceRecordTimed(this.AppObject.RemoteDataAccess.RemoteServerConnectionTimedInfoStartTime,
                     this.AppObject.RemoteDataAccess.RemoteServerConnectionTimedInfoEndTime, TimedInfoOperation.ParadigmConnectToRemoteDatabase,
-                    false, ConfiguratorTypes.UNKNOWN);
+                    false, ConfiguratorTypes.ErrorCode);
             }
         }
         #endregion Performance information
@@ -643,7 +643,7 @@ namespace WeltaRia.ClientApplication
                 if ((rci.ResetDirtyStatus)	)
                 {
                     CurrentQuote cqit = m_oCQ[m_oQuoteControl.CurrentQuote.QuotationID];
-                    cqit.eIsDirty = DirtyStatus.Clean;
+                    cqit.eIsDirty = DirtyStatus.None;
                     m_oCQ[m_oQuoteControl.CurrentQuote.QuotationID] = cqit;
                 }
 
@@ -655,8 +655,8 @@ namespace WeltaRia.ClientApplication
                 }
 
                 // Check Quote Dirty Status, if the status has been changed, set it.
-                if (brci.QuoteDirtyStatus != CommonLibrary.Quotation.DirtyStatus.Clean|| 
-                    rci.QuoteDirtyStatus != CommonLibrary.Quotation.DirtyStatus.Clean)
+                if (brci.QuoteDirtyStatus != CommonLibrary.Quotation.DirtyStatus.None|| 
+                    rci.QuoteDirtyStatus != CommonLibrary.Quotation.DirtyStatus.None)
                 {
                     bool BackgroundClean = (brci.QuoteDirtyStatus == CommonLibrary.Quotation.DirtyStatus.BackgroundClean) ||
                         (rci.QuoteDirtyStatus == CommonLibrary.Quotation.DirtyStatus.BackgroundClean);

@@ -132,7 +132,7 @@ namespace WeltaRia.ClientApplication
 				// the dialog unless the quote is a child reached through a client search.
 				toOpenQuote.oCurrentOpenQuote.QuotationName = AppObject.AppConfig.DefaultQuoteName;
 				toOpenQuote.oCurrentOpenQuote.ProjectName = AppObject.AppConfig.DefaultProjectName;
-				toOpenQuote.eCurrentQuoteSource = CurrentQuoteSource.NewQuote;
+				toOpenQuote.eCurrentQuoteSource = CurrentQuoteSource.New;
 				toOpenQuote.eOpenedLockStatus = OpenedLockStatus.Unknown;
 			
 				// Guid.Empty means keep whatever ID the new quotation generated for itself; a
@@ -223,7 +223,7 @@ namespace WeltaRia.ClientApplication
 						isTemplateQuote = true;
 					}
 					#region "Log the performance operation data for New Quote open (Finish)" 
-					AppObject.InsertPerformanceRecordOperationTotals(PerformanceData.OperationType.NewQuote, true, ConfiguratorTypes.None, null, false, string.Empty);//For New Quote finishing
+					AppObject.InsertPerformanceRecordOperationTotals(PerformanceData.OperationType.NewQuote, true, ConfiguratorTypes.NoConfigurator, null, false, string.Empty);//For New Quote finishing
 					#endregion
 
 					if (toOpenQuote.oCurrentOpenQuote != null && AppObject.AppConfig.ShowPromotionalCustomerPricing)

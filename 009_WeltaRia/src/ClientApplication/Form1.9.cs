@@ -38,9 +38,9 @@ namespace WeltaRia.ClientApplication
                 //if we need to get a newer version  
                 if (dtServerDate > dtLocalDate)
                 {
-                    // Dirty means the local copy has changes not yet on the server, which decides
+                    // UploadToServer means the local copy has changes not yet on the server, which decides
                     // whether the user must be asked before the copy is overwritten.
-                    bool isQuoteDirty = (AppObject.LocalDataAccess.GetQuoteDirtyBit(gQuoteID) == (int)LocalQuoteDirtyBit.Dirty);
+                    bool isQuoteDirty = (AppObject.LocalDataAccess.GetQuoteDirtyBit(gQuoteID) == (int)LocalQuoteDirtyBit.UploadToServer);
 
                     // With skipUIForNonDirtyQuotes set, a clean local copy is imported with no
                     // prompt; a dirty one always gets the dialog so local changes are not lost
@@ -101,7 +101,7 @@ namespace WeltaRia.ClientApplication
 
                         // Recorded only on the dialog path; the prefix tells the performance
                         // record which choice was taken.
-                        AppObject.InsertPerformanceRecordOperationTotals(OperationType.OpenQuote, true, ConfiguratorTypes.None, null, false, prefix);
+                        AppObject.InsertPerformanceRecordOperationTotals(OperationType.OpenQuote, true, ConfiguratorTypes.NoConfigurator, null, false, prefix);
                     }
                     else
                     {

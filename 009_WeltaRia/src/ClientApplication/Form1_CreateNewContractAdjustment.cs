@@ -407,7 +407,7 @@ namespace WeltaRia.ClientApplication
 			}
 
 			if(m_oQuoteControl.CurrentQuote != null &&
-				m_oQuoteControl.CurrentQuote.Status == QuoteStatus.Template) {
+				m_oQuoteControl.CurrentQuote.Status == QuoteStatus.QuoteTemplate) {
 
 				OnCreateNewTemplateOption(m_oQuoteControl.CurrentQuote);
 				return;
@@ -424,7 +424,7 @@ namespace WeltaRia.ClientApplication
 					parentTemplate = childQ;
 				}
 
-				if(parentTemplate != null && parentTemplate.Status == QuoteStatus.Template) {
+				if(parentTemplate != null && parentTemplate.Status == QuoteStatus.QuoteTemplate) {
 					OnCreateNewTemplateOption(parentTemplate);
 					return;
 				}
@@ -544,7 +544,7 @@ namespace WeltaRia.ClientApplication
 				QuoteHelper.BeforeTemplateOptionSave(m_oProgrammingPoints, AppObject, setup.ChildQuote, setup.QuoteToAdjust.QuotationID);
 				// The status is set after the programming-point hook and before the save, so the
 				// option is stored as a template.
-				childTemplate.Status = QuoteStatus.Template;
+				childTemplate.Status = QuoteStatus.QuoteTemplate;
 
 				SaveChildQuote(ParentTemplate, childTemplate);
 

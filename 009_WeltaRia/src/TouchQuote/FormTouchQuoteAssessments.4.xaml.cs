@@ -176,7 +176,7 @@ namespace WeltaRia.TouchQuote
 
         private void InitializeTouchQuoteForWindowsApplication()
         {
-            AppObject.VersionIDNoAppDomain = AppObject.LocalDataAccess.GetCurrentVersionID(AppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.Paradigm));
+            AppObject.VersionIDNoAppDomain = AppObject.LocalDataAccess.GetCurrentVersionID(AppObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor));
             AppObject.CreateThreadLocalDataAccess();
             AppObject.CreateNetworkMonitor();
             AppObject.NetworkStatusChanged += m_oAppObject_NetworkStatusChanged;

@@ -82,7 +82,7 @@ namespace WeltaRia.TouchQuote
             ValidQuoteResult oValidQuoteResult = new ValidQuoteResult();
             // Every message is shown before IsValid is checked, so the user sees all problems from
             // this pass, not just the first one.
-            foreach (InvalidQuoteMessage item in oQuoteBusinessLogic.ValidQuoteBizLogic(quoteToCreate, QuoteStatus.Order, oValidQuoteResult, DirtyStatus.NotDirty))
+            foreach (InvalidQuoteMessage item in oQuoteBusinessLogic.ValidQuoteBizLogic(quoteToCreate, QuoteStatus.Ordered, oValidQuoteResult, DirtyStatus.None))
             {
                 await ShowMessageBoxAsync(item);
             }
@@ -192,7 +192,7 @@ namespace WeltaRia.TouchQuote
                 // The error and dirty flags are cleared for this quote even if the order returned
                 // no ID or a save failed.
                 AppObject.LocalDataAccess.ClearQuoteError(quoteToCreate.QuotationID);
-                AppObject.LocalDataAccess.UpdateQuoteDirtyBit(quoteToCreate.QuotationID, LocalQuoteDirtyBit.NotDirty);
+                AppObject.LocalDataAccess.UpdateQuoteDirtyBit(quoteToCreate.QuotationID, LocalQuoteDirtyBit.None);
             }
 
             // Runs after every path that gets this far, including a failed workflow start, so the

@@ -2046,7 +2046,7 @@ namespace WeltaRia.TouchQuote
 										if (bFlag)
 											oLIM.ReturnLIM = CommonLibrary.Quotation.ReturnLIMTypes.Return;
 										else
-											oLIM.ReturnLIM = CommonLibrary.Quotation.ReturnLIMTypes.Normal;
+											oLIM.ReturnLIM = CommonLibrary.Quotation.ReturnLIMTypes.None;
 									}
 								}
 							}
@@ -2079,7 +2079,7 @@ namespace WeltaRia.TouchQuote
 									if (bFlag)
 										oLIM.ReturnLIM = CommonLibrary.Quotation.ReturnLIMTypes.Return;
 									else
-										oLIM.ReturnLIM = CommonLibrary.Quotation.ReturnLIMTypes.Normal;
+										oLIM.ReturnLIM = CommonLibrary.Quotation.ReturnLIMTypes.None;
 								}
 								// Lines of the same brand are repriced together for tiered
 								// promotions.
@@ -2345,7 +2345,7 @@ namespace WeltaRia.TouchQuote
 								if (bResults && oStart != DateTime.MinValue && AddPerformanceDataStatic.AddPerformanceDataObject != null)
 								{
 									AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(oStart, DateTime.Now, TimedInfoOperation.Copy,
-										true, ConfiguratorTypes.None, false, oInfo.LIM.BrandID);
+										true, ConfiguratorTypes.NoConfigurator, false, oInfo.LIM.BrandID);
 								}
 
 								// add the lines created by the copy; AddAssessmentLine determines whether each line belongs here
@@ -2400,7 +2400,7 @@ namespace WeltaRia.TouchQuote
 					{
 						Quote = CurrentQuote,
 						LIM = oLIM,
-						CancelledStatus = CanceledStatus.Canceled,
+						CancelledStatus = CanceledStatus.True,
 						SuppressUI = false,
 						HardDeleted = false,
 						CustomerCancel = false,
@@ -2849,7 +2849,7 @@ namespace WeltaRia.TouchQuote
 			{
 				bRes = true;
 				foreach (clsLineItem oItem in oLIM.LineItems)
-					if (oItem.Canceled != CanceledStatus.Canceled)
+					if (oItem.Canceled != CanceledStatus.True)
 						bRes = false;
 			}
 			return bRes;

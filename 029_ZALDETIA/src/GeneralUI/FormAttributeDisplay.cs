@@ -78,7 +78,7 @@ namespace ZALDETIA.GeneralUI
             if (m_oAppObject.DataAccess != null)
             {
                 m_gWindowAndDoorConfiguratorID =
-                    m_oAppObject.DataAccess.GetConfiguratorID(ConfiguratorTypes.ConfiguratorTypeWindow);
+                    m_oAppObject.DataAccess.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor);
             }
 
             // Maps each attribute column name to its grid column.
@@ -1251,7 +1251,7 @@ namespace ZALDETIA.GeneralUI
         /// <param name="valueAddRowExists"></param>
         private void HasValueAddRow(AttributeDisplayRow AttrRow, clsLineItem lineItem, int LineNumber, ref bool valueAddRowExists)
         {
-            if (lineItem.ConfiguratorType == ConfiguratorTypes.Value_Add)
+            if (lineItem.ConfiguratorType == ConfiguratorTypes.ValueAdd)
             {
                 if (AttrRow.LineNumber == LineNumber.ToString() + "-" + lineItem.Number.ToString())
                 {

@@ -167,7 +167,7 @@ namespace WeltaRia
                     if ((m_ConfigAppObject != null) && m_ConfigAppObject.RecordPerformanceData && (AddPerformanceDataStatic.AddPerformanceDataObject != null))
                     {
                         AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtBuildMoreStart, DateTime.Now, TimedInfoOperation.ConfiguratorNewQuickProject, true, 
-							CommonLibrary.ConfiguratorTypes.WindowDoor, Windowset.GetIdentifierForWindowSetList(oBMSession.WindowGroup.WindowSets), ((m_ConfigAppObject == null) ? Guid.Empty : m_ConfigAppObject.ConfiguratorSessionID), this.UseUXConfigurator(), oBMSession.WindowGroup.DataAccess.CurrentBrandID);
+							CommonLibrary.ConfiguratorTypes.WindowAndDoor, Windowset.GetIdentifierForWindowSetList(oBMSession.WindowGroup.WindowSets), ((m_ConfigAppObject == null) ? Guid.Empty : m_ConfigAppObject.ConfiguratorSessionID), this.UseUXConfigurator(), oBMSession.WindowGroup.DataAccess.CurrentBrandID);
                     }
                 }
             }

@@ -286,7 +286,7 @@ namespace WeltaRia
                                 {
                                     if (AddPerformanceDataStatic.AddPerformanceDataObject != null)
                                     {
-                                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(perfStartDatestamp, DateTime.Now, TimedInfoOperation.UpdatePricingLineItem, true, ConfiguratorTypes.WindowAndDoorConfigurator, Windowset.GetIdentifierForWindowSetList(windowgroup.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), windowgroup.DataAccess.CurrentBrandID);
+                                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(perfStartDatestamp, DateTime.Now, TimedInfoOperation.UpdatePricingLineItem, true, ConfiguratorTypes.WindowAndDoor, Windowset.GetIdentifierForWindowSetList(windowgroup.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), windowgroup.DataAccess.CurrentBrandID);
                                     }
                                 }
 
@@ -560,8 +560,8 @@ namespace WeltaRia
                 {
                     if (AddPerformanceDataStatic.AddPerformanceDataObject != null)
                     {
-                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.EditWindowGroup, true, ConfiguratorTypes.WindowAndDoorConfigurator, Windowset.GetIdentifierForWindowSetList(editWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), editWG.DataAccess.CurrentBrandID);
-                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.EditWindowGroup_Datebase, true, ConfiguratorTypes.WindowAndDoorConfigurator, Windowset.GetIdentifierForWindowSetList(editWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), editWG.DataAccess.CurrentBrandID);
+                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.EditWindowGroup, true, ConfiguratorTypes.WindowAndDoor, Windowset.GetIdentifierForWindowSetList(editWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), editWG.DataAccess.CurrentBrandID);
+                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.EditWindowGroup_Datebase, true, ConfiguratorTypes.WindowAndDoor, Windowset.GetIdentifierForWindowSetList(editWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), editWG.DataAccess.CurrentBrandID);
                     }
                 }
 
@@ -579,7 +579,7 @@ namespace WeltaRia
                         {
                             if (AddPerformanceDataStatic.AddPerformanceDataObject != null)
                             {
-                                AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.EditWindowGroup_Conversion, true, ConfiguratorTypes.WindowAndDoorConfigurator, Windowset.GetIdentifierForWindowSetList(editWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), editWG.DataAccess.CurrentBrandID);
+                                AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.EditWindowGroup_Conversion, true, ConfiguratorTypes.WindowAndDoor, Windowset.GetIdentifierForWindowSetList(editWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), editWG.DataAccess.CurrentBrandID);
                             }
                         }
                         if (editWG.ForceQuoteSpecialOrderApproval != ZALDETIA.CommonLibrary.QuoteSpecialOrderApprovalChanges.Unchanged)

@@ -58,7 +58,7 @@ namespace WeltaRia
                         if (m_ConfigAppObject != null && m_ConfigAppObject.RecordPerformanceData && AddPerformanceDataStatic.AddPerformanceDataObject != null)
                         {
                             AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(DCTime, DateTime.Now, TimedInfoOperation.RetrieveDataFromIWindowDoorViaLineItemMaster,
-                                true, ConfiguratorTypes.WindowAndDoorConfigurator, Windowset.GetIdentifierForWindowSetList(oMullWG.CommonDLL.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), oMullWG.DataAccess.CurrentBrandID);
+                                true, ConfiguratorTypes.WindowAndDoor, Windowset.GetIdentifierForWindowSetList(oMullWG.CommonDLL.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), oMullWG.DataAccess.CurrentBrandID);
                         }
                         oMullWG.GenerateBOM();
                         oMullWG.CommonDLL.GenerateDescriptions();

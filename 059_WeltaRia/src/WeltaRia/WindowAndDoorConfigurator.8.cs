@@ -221,7 +221,7 @@ namespace WeltaRia
                         // recorder object exists.
                         if(m_ConfigAppObject != null && m_ConfigAppObject.RecordPerformanceData && ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject != null)
                         {
-                            ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(oStartDT, DateTime.Now, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.configsetup, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.Standard, Windowset.GetIdentifierForWindowSetList(oAssessmentWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), oAssessmentWG.DataAccess.CurrentBrandID);
+                            ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(oStartDT, DateTime.Now, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.configsetup, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor, Windowset.GetIdentifierForWindowSetList(oAssessmentWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), oAssessmentWG.DataAccess.CurrentBrandID);
                         }
 
                         return newDialog;
@@ -531,7 +531,7 @@ namespace WeltaRia
 			// would then be meaningless.
 			if (!bCustomProcessIfEmptyAndPromptSkipped && m_ConfigAppObject != null && m_ConfigAppObject.RecordPerformanceData && ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject != null)
 			{
-				ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(decStart, decEnd, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.dec, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.Standard, Windowset.GetIdentifierForWindowSetList(oWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), oWG.DataAccess.CurrentBrandID);
+				ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(decStart, decEnd, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.dec, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor, Windowset.GetIdentifierForWindowSetList(oWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), oWG.DataAccess.CurrentBrandID);
 			}
 
 
@@ -627,9 +627,9 @@ namespace WeltaRia
                                 oCloneLIM = ConvertWGToLIMForNewLine(oCloneLIM, wgTemp, ZALDETIA.CommonLibrary.ConfigurationStatus.CompletedNormally, true, true);
                                 if (m_ConfigAppObject != null && m_ConfigAppObject.RecordPerformanceData && ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject != null)
                                 {
-                                    ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(decStart, decEnd, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.dec, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.Standard, Windowset.GetIdentifierForWindowSetList(wgTemp.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), wgTemp.DataAccess.CurrentBrandID);
+                                    ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(decStart, decEnd, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.dec, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor, Windowset.GetIdentifierForWindowSetList(wgTemp.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), wgTemp.DataAccess.CurrentBrandID);
 
-                                    ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(decStart, decEnd, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.confignew, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.Standard, Windowset.GetIdentifierForWindowSetList(wgTemp.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), wgTemp.DataAccess.CurrentBrandID);
+                                    ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(decStart, decEnd, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.confignew, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor, Windowset.GetIdentifierForWindowSetList(wgTemp.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), wgTemp.DataAccess.CurrentBrandID);
                                 }
                                 break;
                         }

@@ -273,7 +273,7 @@ namespace WeltaRia
                         aydee.InsertConfiguratorPerformanceRecordTimed(
                             timedOperationStartForEDI, DateTime.Now,
                             ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.CalculatePriceEDI, true,
-                            CommonLibrary.ConfiguratorTypes.PP,
+                            CommonLibrary.ConfiguratorTypes.WindowAndDoor,
                             Windowset.GetIdentifierForWindowSetList(wg.WindowSets),
                             m_ConfigAppObject.ConfiguratorSessionID,
                             this.UseUXConfigurator(),
@@ -367,7 +367,7 @@ namespace WeltaRia
                 }
                 oLi.LineItemID = curMWG.ID;
                 oLi.ConfiguratorID = this.ConfiguratorID;
-                oLi.ConfiguratorType = CommonLibrary.ConfiguratorTypes.PP;
+                oLi.ConfiguratorType = CommonLibrary.ConfiguratorTypes.WindowAndDoor;
                 fMiscTax = fMiscTax + fMiscNonTax;
                 oLi.ManufacturerFreight = curMWG.CommonDLL.ManufacturerFreight;
                 oLim.AddLineItem(oLi);

@@ -974,7 +974,7 @@ namespace WeltaRia.SpecialOrder
 				{
 					sBOM += LI.SpecialOrderChangesDocument + "|||";
 
-					if (LI.Canceled == CanceledStatus.Canceled)
+					if (LI.Canceled == CanceledStatus.True)
 						bReadOnly = true;
 				}
 

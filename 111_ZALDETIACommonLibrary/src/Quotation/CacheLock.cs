@@ -14,9 +14,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		WriteLock,
 		OpenLock,
 		FileLock,
-		MasterCacheLock,
-		CacheReadLock = ReadLock,
-		RemoteDesktopOpenLock = OpenLock
+		MasterCacheLock
 	}
 
 	/// <summary>

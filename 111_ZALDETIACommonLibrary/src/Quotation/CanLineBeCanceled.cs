@@ -16,10 +16,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		// Named by 009 (WeltaRia.ClientApplication).
 		Canceled = 12, CanceledByUnit = 13, IsVendorPO = 14, Uncanceled = 15,
 		// appended for 078 MasterControlQoute (h078b)
-		Can = CanBeCanceled,
-		Cant = CannotBeCanceled,
 		CanUncancel = CanBeUncanceled,
-		CantUncancel = CannotBeUnCanceled,
 		Error = 16,
 	}
 }

@@ -7,20 +7,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	{
 		False,
 		True,
-		NotCanceled = False,
-		CancelTrue = True,
-		Canceled = True,
-		IsActive = False,
-		Yes = True,
-		Uncancel = False,
-		Cancelled = True,
 		// Named by 123 (BaseQuoteHeader).
 		Deleted = 2,
-		// Named by 009 (WeltaRia.ClientApplication).
-		Uncanceled = False,
 		// Named by 009 (Form1).
-		Enabled = 3, QuotedNoActionTaken,
-		// Named by 087 (the invoice XML creator) (appended).
-		YesLine = True
+		Enabled = 3, QuotedNoActionTaken
 	}
 }

@@ -18,13 +18,6 @@ namespace ZALDETIA.CommonLibrary
         Blank = 16,
         ChargeLine = 17,
         ManualLineForContractor = 18,
-        // The window and door configurator is the standard one, and its lines are the windows and system units.
-        Standard = WindowAndDoor,
-        Paradigm = WindowAndDoor,
-        Window = WindowAndDoor,
-        SystemUnit = WindowAndDoor,
-        None = NoConfigurator,
-        CatalogConfigurator = Catalog,
         Product = 19,
         ElvovioCat = 20,
         BranchCat = 21,
@@ -59,17 +52,11 @@ namespace ZALDETIA.CommonLibrary
         VirtualFence = 50,
         VirtualFloor = 51,
         VirtualPergola = 52,
-        Windows = WindowAndDoor,
-        Unknown = ErrorCode,
-        NotSet = ErrorCode,
         CPQ = 53,
         Cellar = 54,
         NewDrawing = 55,
         PKConfigurator = 56,
         Pricing = 57,
-        MainPK = WindowAndDoor,
-        Primary = WindowAndDoor,
-        Unit = WindowAndDoor,
         ClothConfigurator = 58, CommercialSeriesConfigurator = 59, ExtraItem = 60,
         UserMade = 61,
         CustomFree = 62,
@@ -79,16 +66,7 @@ namespace ZALDETIA.CommonLibrary
         APT4QuoteLine = 66,
         SystemLogin = 67,
         MDLConfigurator = 68,
-        Default = WindowAndDoor,
-        PaardPlus = WindowAndDoor,
         Contractor = ManualLineForContractor,
-        CatalogPricing = Catalog,
-        undefined = NoConfigurator,
-        ConfiguratorVersion1And2 = WindowAndDoor,
-        ConfiguratorTypeWindow = WindowAndDoor,
-        Value_Add = ValueAdd,
-        ParadigmConfigurator = WindowAndDoor,
-        Service = ServiceOrder,
         // Members the business logic names (appended).
         Configurator = 69,
         CrossLine = 70,
@@ -105,8 +83,8 @@ namespace ZALDETIA.CommonLibrary
         REF = 81,
         // Types the configurator call (092) names: its configurator choice, line and costing checks and the configurator classes it loads without an application domain.
         TLC_Measurement_Data_Input = 82, GiftCardItems, CreditCardItems, CustomerAssessment, SERIES, PrefinishingConfiguration, Entourage, IntelliQuote, BOM, PDF, IntelliSpec, BaseProduct, Payload, Generic, clsConcordia, clsSlidingQP3, clsSlidingTP3, clsSplinedQP, clsSplinedTim, clsSlidingSp3NW, clsGullwingWin, clsPatioDoors, clsGeneric, clsPatio, clsOriaBO, clsOriaHSP, clsOriaFix, clsWallPanel,
-        // The Configurators table's cancellation fee type (10) by the name the helper classes (152) give it.
-        CancelFee = 10,
+        // The Configurators table's cancellation fee type (10).
+        CancellationFee = 10,
         WpfSalesDoc = 200, // (explicit: the members above are numbered by hand)
         CenterPoint = 111,
         CenterpointReports = 112,
@@ -136,19 +114,19 @@ namespace ZALDETIA.CommonLibrary
         // Named by 078 (CenterpointQuoteControls).
         StockUnitConfigurator = 217,
         // Named by 154 (UpdatePK).
-        CancellationPenalty = CancelFee, Normal = Standard, ItemMaster = 218, CountWithinLineItem = 219, OptionList = 220,
+        ItemMaster = 218, CountWithinLineItem = 219, OptionList = 220,
         // Named by 109 (TrackingShared's sales order display).
         CUT_TO_LENGTH = 221, BIRDSOFT = 222,
         // Named by 123 (BaseQuoteHeader).
         Inventory = 223, Orders = 224,
         // Named by 009 (WeltaRia.ClientApplication).
-        WinDoor = WindowAndDoor, Manual = ManualLineType, Accessory = ACCESSORY, Cabinets = Cabinetry, CancellationFee = CancelFee, Misc = 225, AccessoryFrenchDoor = 226, Stone = 227,
+        Accessory = ACCESSORY, Cabinets = Cabinetry, Misc = 225, AccessoryFrenchDoor = 226, Stone = 227,
         // Named by 009 (WeltaRia.ClientApplication).
         Nonspecific = 427,
         // Named by 026 (Tracking: the lines whose attributes it shows).
         AdvancedConfigurator = 428,
         // Named by 009 (Form1).
-        UNKNOWN = Unknown, ConfiguratorType_Manual = Manual, All = 429, Any, BMH, Dealer, Invalid, ParadigmPlus, PriceConfigurator, Quail, RunReturnMaintenance, RunServiceMaintenance, eReportViewer, eStandardConfigurator,
+        All = 429, Any, BMH, Dealer, Invalid, ParadigmPlus, PriceConfigurator, Quail, RunReturnMaintenance, RunServiceMaintenance, eReportViewer, eStandardConfigurator,
         AttachmentToken,
         CatalogItem,
         Completion,
@@ -199,7 +177,7 @@ namespace ZALDETIA.CommonLibrary
         // Named by 269 (FormEditGroup: the part configurator types a group may take; their table numbers are not in the checkout).
         PartChecklist = 496, ConfigPartChecklist, Options,
         // Named by the line configurators (107, 138, 139, 225).
-        ManualLine = ManualLineType, ManualLineContractor = ManualLineForContractor, NonConfiguratorPart = NonConfigPart, NonConfiguredParts = NonConfigPart,
+        ManualLineContractor = ManualLineForContractor,
         SimpleAddOn = 610, ProjectConfigurator = 611, UserEnteredPart = 612,
         // Named by 138 (the manual line and the documents under it).
         ptConfigurator = 613, ptZALDETIADocument = 614,
@@ -209,35 +187,23 @@ namespace ZALDETIA.CommonLibrary
         ConfigurableOnly = 619, EDI = 620, QuickSpecSelectAmateProductLine = 621,
         // Named by 101 (the older tax helper, where 005's PricingShared has Contractor and ExtraItem).
         NonItem = Contractor, OptionalItem = ExtraItem,
-        // Named by 118 (the load test wrapper): the base (window and door) configurator.
-        Base = WindowAndDoor,
         // Named by the older DEC controls (243).
-        DEC = WindowAndDoor,
         WindowSet = 622,
         // Named by the configurator's screens (132).
         AV = 623,
         DACS = 624,
         DECGraphic = 625,
         eCenterpoint = 626,
-        // Named by 104 (the load quantity dialog): lines of a configurator outside the suite, loaded by whole orders as Standard ones.
+        // Named by 104 (the load quantity dialog): lines of a configurator outside the suite, loaded by whole orders as window and door ones.
         OutsideConfigurator = 627,
-        // Named by 165 (the product selection form): the window and door configurator's own window, and the parts configurator its Parts switches to.
-        MAIN_WINDOW = WindowAndDoor,
-        ALT_CARTCONFIGURATOR = Part,
         // Named by the configurator's screens (132).
         CombinedConfigurator = 628,
         DECConfigurator = 629,
         Full = 630,
         Local = 631,
-        // Named by the graphic DEC screen (132's FormMain): the parts configurator its Parts button switches to.
-        PartsConfigurator = Part,
-        // Named by 059's window and door configurator (appended).
-        PP = WindowAndDoor,
-        WindowAndDoorConfigurator = WindowAndDoor,
-        WindowDoor = WindowAndDoor,
         // Named by 189 (the work order manager): internal and requisition lines, and an internal requisition's lines (199's Task).
         Internal = 632, Requisition = 633, InternalRequisition = Task,
-        // Named by 104 (the shipping screens): the traditional window and door lines, assemblies, kit children, and groups of lines not configured or not found.
-        Traditional = WindowAndDoor, Assembly = 634, ShippingAssembly = 635, KitChild = 636, NotConfigured = 637, IncompleteSearch = 638
+        // Named by 104 (the shipping screens): assemblies, kit children, and groups of lines not configured or not found.
+        Assembly = 634, ShippingAssembly = 635, KitChild = 636, NotConfigured = 637, IncompleteSearch = 638
     }
 }

@@ -28,6 +28,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		New,
 		Edit,
 		// Named by 009 (Form1).
-		NewQuote = New, FROMLIB = Edit + 1, MyCopy, NoQuote, None, NotFound, Opening, Unknown
+		FROMLIB = Edit + 1, MyCopy, NoQuote, None, NotFound, Opening, Unknown
 	}
 }

@@ -64,11 +64,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
         NONE = 114,
         QuoteLocked = 115,
         QuoteUpdated = 116,
-        Create = Add,
-        Modify = Edit,
-        Resequence = ReNumber,
-        CopyLine = Copy,
-        CancelLines = Canceled,
         ForcedToOrderFromSpecifiedVendor = 117,
         QuickHistory = 118,
         QuoteRevisionAdded = 119,
@@ -77,7 +72,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
         VerificationComplete = 122,
         VerificationUpdateBom = 123,
         zaldetiaOrderPad_WorkFlow_Cancelled = 124,
-        Printed = Print,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         WorkflowTaskSet = 125, WorkflowUpdate,
         // Named by 219 (the workflow screens).

@@ -4,9 +4,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	{
         LineItem,
         LineItemMaster,
-        LI = LineItem,
-        LI_MASTER = LineItemMaster,
-        Standard = LineItem,
         QuickChange = 2,
 	}
 }

@@ -13,27 +13,19 @@ namespace ZALDETIA.CommonLibrary.Quotation
         FromCloud,
         FromCloudButDontKill,
         QuoteHeader,
-        Clean = None,
-        Dirty = UploadToServer,
-        DIRTY_EDIT_REMOTE = UploadToCache,
 		SaveOnLocalServer = QuoteHeader + 1,
-		ForceDirtyBit = SaveOnLocalServer + 1, ContentDirty = UploadToServer,
-        LocalLinePrice = UploadToCache, NoBitSet = None, Child = JustUploadChildQuoteFlag,
+		ForceDirtyBit = SaveOnLocalServer + 1,
 		Clean_ClientAndServer = 9,
 		Clean_ClientOnly = 10,
-		// Named by 009 (WeltaRia.ClientApplication).
-		DirtyQuote = UploadToServer,
 		// Named by 009 (Form1).
-		QuoteClean = Clean, QuoteNotDirty = Clean, Clear = 11, CreateNew, DB_UNCLEANED, Quote, QuoteHeaderChangedOnServer, Updated, downloadNeeded, uploadNeeded,
+		Clear = 11, CreateNew, DB_UNCLEANED, Quote, QuoteHeaderChangedOnServer, Updated, downloadNeeded, uploadNeeded,
 		// Named by 009 (WeltaRia.ClientApplication).
-		CacheQuoteFailed = 42, NotDirty = None,
+		CacheQuoteFailed = 42,
 		// Named by 009 (Form1.26).
 		DeleteSave = 43, Save = 44,
 		// appended for 078 MasterControlQoute (h078b)
 		QuoteStructureDirty = 45,
 		// appended for 078 MasterControlQoute (h078b)
 		Unknown = 46,
-		// Named by 118 (the load test wrapper, once the quote is on the server): clean.
-		Saved = None,
 	} 
 }

@@ -15,12 +15,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
         /// <summary>Indicates the question is a date picker</summary>
         DatePicker,
         /// <summary>Indicates the question is notes</summary>
-        Notes,
-        DropDownList = ComboBox,
-        TextBox = FreeText,
-        Choice = ComboBox,
-        Date = DatePicker,
-        Note = Notes,
-        Text = FreeText
+        Notes
     }
 }

@@ -25,17 +25,13 @@ namespace ZALDETIA.CommonLibrary.Quotation
         LatestRequestedDeliveryDate,
         CustomerRequestedQuoteDate,
         ClientIntegrationID,
-        Client = ClientName,
-        Contact = ContactName,
-        Date = CreationDate,
         ClientID = 13,
         CloseDate = 14,
         Company = 15,
         IntegrationCode = 16,
         LastRemoteUpdate = 17,
         QuoteOrderedDate = 18,
-        PO = PONumber,
         // Named by 009 (the project grid).
-        CustomerPO = PONumber, LastUpdatedOn = LastModified, BookDate = 19, CustomField1, CustomField2,
+        BookDate = 19, CustomField1, CustomField2,
 	}
 }

@@ -9,7 +9,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	public enum ProjectTreeJoinTables
 	{
         Clients,
-        Contacts,
-        Client = Clients
+        Contacts
 	}
 }

@@ -341,7 +341,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
                 {
                     if (line.productionStatus == ProductionStatus.None)
                     {
-                        if (line.ConfiguratorType == ConfiguratorTypes.None ||
+                        if (line.ConfiguratorType == ConfiguratorTypes.NoConfigurator ||
                             line.ConfiguratorType == ConfiguratorTypes.CustomLineItem || line.ConfiguratorType == ConfiguratorTypes.Part ||
                             line.ConfiguratorType == ConfiguratorTypes.NonConfigPart)
                         {

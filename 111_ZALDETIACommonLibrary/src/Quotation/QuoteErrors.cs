@@ -11,7 +11,5 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Pricing,
         PKError,
 		NotLoaded,
-		NoError = None,
-		Success = None,
 	}
 }

@@ -12,18 +12,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Table = 4,
 		SMALL = 5,
 		EVERYTHING = 6,
-		One = VersionOne,
-		V1 = VersionOne,
-		Version1 = VersionOne,
-		Version_1 = VersionOne,
-		SchemaVersionOne = VersionOne,
-		v1SavedFromWTSPDAOrEarlier = VersionOne,
-		Two = VersionTwo,
-		Version2 = VersionTwo,
-		Version_2 = VersionTwo,
-		SchemaVersionTwo = VersionTwo,
-		v2SavedFromWTSPDAOrLater = VersionTwo,
-		CurrentVersion = VersionTwo,
 		// Named by 009 (WeltaRia.ClientApplication).
 		SMARTLINEITEM = 7
 	}

@@ -50,8 +50,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
         InBetween,
         QuoteUnknown,
         InProcessing,
-        Undefined = None,
-        FULLY_DELETED = Deleted,
         NotProcessed = InProcessing + 1,
 		OrderReview,
 		UnCertifyPending,
@@ -62,13 +60,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
         ScreenReleaseInProcess = 50,
         Sold = 51,
         TemplateOrOption = 52,
-        NotSet = None,
-        WaitForResponse = 53, Order_sold = Ordered,
+        WaitForResponse = 53,
         Active = 54,
         ReturnEntered = 55,
-        Verification = PendingVerification,
-        OrderManufacturer = Ordered,
-        Order = Ordered,
         AcceptedByBuilder = 56,
         AcceptedByManufacturer = 57,
         Unknown = QuoteUnknown,
@@ -80,9 +74,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
         Maintenance = 63,
         bQSEstimate = Estimate,
         bQSInProgress = InProcessing,
-        bQSOrdered = Ordered,
-        bQSProduction = InProduction,
-        QuoteStatusOrdered = Ordered,
         QuoteStatusNotYetOrdered = Quote,
         QuoteStatusInProcess = InProcessing,
         QuoteStatusPartiallyComplete = bQSPartial,
@@ -97,9 +88,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
         ReadyForFinalOrder = 70,
         POPending = 71,
         PendingSpecialOrderApproval = 72,
-        // The dealer/vendor code's short names.
-        qsBK = Booked, qsCE = Certified, qsCO = Contracted, qsNG = Engineering, qsOR = Ordered, Processed = Ordered,
-        Template = QuoteTemplate,
         Engineered = 73,
         PENDING = 74,
         PendingApproval = 75,
@@ -149,8 +137,8 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	    Review = 170,
 	    ReviewUrgently = 171,
 	    SpecialOrder = 172,
-	    // Named by 009 (the project tree/grid and Form1): the same statuses under their names there, then new ones.
-	    QuoteCancelled = Canceled, QuoteCertified = Certified, QuoteArchived = Archived, QuoteOrderHold = OrderHeld, QuoteSpecialOrder = SpecialOrder, PendingBooking = PendingBooked, PendingPrepaidNumberEntry = PendingPrePayNumber, WaitingForVerification = PendingVerification,
+	    // Named by 009 (the project tree/grid and Form1): two statuses under their names there, then new ones.
+	    QuoteArchived = Archived, QuoteSpecialOrder = SpecialOrder,
 	    RubberStampNotYetProcessed = 173, Prospect, PendingOrderUploadError, WaitingForSpecialOrder, ReadyToCreateWebOrderJD, PendingScratchError, PendingOrderWithErrors, PendingOrderProcessing, Bid, QuoteOnHold, PendingOrderSubmission, PendingOrderConfirmation, Dirty, Waiting_On_Engineering, VerificationRequested, SPECIALORDERSENT, SENTTOADMIN, RECEIVEDFROMADMIN, PendingReverification, PendingOrderTransmission, OrderTransmitted, OrderProcessing, OrderPlaced, Memo, Executed, Credit,
 		// Named by 154 (UpdatePK).
 		Pending = PENDING, Proposal = Credit + 1, ReorderPO, UpdateInProcess,
@@ -161,7 +149,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         // Named by 009 (WeltaRia.ClientApplication).
         QuoteOrdered = quoteOrdered,
         // Named by 009 (Form1).
-        CERTIFIED = Certified, HELD_ORDER = OrderHeld, OrderHold = OrderHeld, NEW_QUOTE = NewQuote, OPEN = Open, QUOTE_TEMPLATE = QuoteTemplate, SPECIAL_ORDER = SpecialOrder, SavedToServer = SaveToServer, OrderUnsubmitted = OrderedUnsubmitted, qsArchived = Archived, qsCanceled = Canceled, qsCertified = Certified, qsContract = Contract, qsContracted = Contracted, qsInvoiced = Invoiced, qsOrderHeld = OrderHeld, qsOrderPending = PendingOrder, qsOrderSubmitted = OrderSubmitted, qsOrdered = Ordered, qsPendingPO = POPending, qsQuote = Quote, qsReOrder = ReOrder, qsRejected = Rejected, qsShipped = Shipped, AsObtained = VoidedStruckOff + 1, AutoQuote, ChangeOrder, ChangedInPostconfiguration, CheckedOut, Contracting, ENG_PENDING, Live, NewUnordered, OrderDeleted, Packaged, PendingEngineeringApproval, PendingPriced, Priced, QuoteInEdit, QuoteQueuedForOrder, Source, SpecialOrderEngineerFinalApproval, SubmittedForOrder, qsDraft, qsOrderApproval, qsOrderDraft, qsPOStarted, qsPartialShipped,
+        NEW_QUOTE = NewQuote, OPEN = Open, SPECIAL_ORDER = SpecialOrder, OrderUnsubmitted = OrderedUnsubmitted, qsArchived = Archived, qsContract = Contract, qsOrderSubmitted = OrderSubmitted, qsPendingPO = POPending, qsQuote = Quote, qsReOrder = ReOrder, AsObtained = VoidedStruckOff + 1, AutoQuote, ChangeOrder, ChangedInPostconfiguration, CheckedOut, Contracting, ENG_PENDING, Live, NewUnordered, OrderDeleted, Packaged, PendingEngineeringApproval, PendingPriced, Priced, QuoteInEdit, QuoteQueuedForOrder, Source, SpecialOrderEngineerFinalApproval, SubmittedForOrder, qsDraft, qsOrderApproval, qsOrderDraft, qsPOStarted, qsPartialShipped,
         // Named by 009 (WeltaRia.ClientApplication).
         IsTemplate = 521,
         // Named by 009 (Form1): a status of its own beside PendingOrder (Form1.24 switches on both).

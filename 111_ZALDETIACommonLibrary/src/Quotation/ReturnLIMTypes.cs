@@ -9,15 +9,12 @@ namespace ZALDETIA.CommonLibrary.Quotation
         Return,
         Parent,
         CanceledLineDeleted = 3,
-        Normal = None,
         Unread = 4,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         ReturnLimSubtotalsReversed = 5,
-        ReturnLIM = Return,
-        NoReturnLIM = None,
         CreditLine = 6,
         // Named by 009 (WeltaRia.ClientApplication).
-        NotReturn = None, ReturnAll = 7,
+        ReturnAll = 7,
         // Named by 009 (Form1).
         AddedForReturn = 8, ExistingLIMReferencedForReturn,
         Yes,

@@ -8,7 +8,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		LockUp,
 		Warranty,
 		Searched,
-		None = NotSpecified,
 		Measurement = 4,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
 		DealerService = 5,

@@ -9,19 +9,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		NotValidForProductGroup,
 		PricingNotValid,
 		NotValidForStartStopDate,
-		FilteredRemove = NotValidForProductGroup,
-		FilteredPrompt = PricingNotValid,
-		Filtered = NotValidForStartStopDate,
-		All = Valid,
 	    // Members the business logic names (appended).
 	    WriteProtectedIfNoFilteredSizes = 4,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
 		CannotUseOutsideDateRange = 5, NotInDateRangeForPricing, NotInDateRangeForShipping, NotUseable, PromptUseable, RequiresFeedback, RestrictedUseable, UnavailableCost,
 		// Named by 123 baseShippingControl (the line may be edited and deleted).
-		EditAndDelete,
-		Useable = Valid,
-		PermissionGranted = Valid,
-		// Named by 009 (WeltaRia.ClientApplication).
-		ProductGroupFiltering = NotValidForProductGroup, InvalidPricing = PricingNotValid, StartStopDates = NotValidForStartStopDate
+		EditAndDelete
 	}
 }

@@ -1412,7 +1412,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
                 // Only catalog-configurator items rebuild the parsed object when the raw string is
                 // set. For other types, ExtraDataClass keeps its earlier content until it is next
                 // reloaded.
-                if ( this.ConfiguratorType == ConfiguratorTypes.CatalogConfigurator )
+                if ( this.ConfiguratorType == ConfiguratorTypes.Catalog )
                 {
                     this.ExtraDataClass = new ExtraData( value );
                 }

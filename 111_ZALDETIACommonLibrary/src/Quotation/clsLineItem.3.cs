@@ -1242,9 +1242,9 @@ namespace ZALDETIA.CommonLibrary.Quotation
         public bool LeadTimeComplete()
         {
             // A line is still incomplete only when all of these hold: it is configured by
-            // Paradigm, not PK-generated, has no calculated lead time, and is neither deleted nor
+            // the window and door configurator, not PK-generated, has no calculated lead time, and is neither deleted nor
             // canceled. Any other line counts as complete.
-            if ((ConfiguratorType == ConfiguratorTypes.Paradigm) && (IsPKGenerated == false) &&
+            if ((ConfiguratorType == ConfiguratorTypes.WindowAndDoor) && (IsPKGenerated == false) &&
                 (LeadTime == LeadTimeStatic.LEAD_TIME_NOT_CALCULATED) && (Deleted == false) && (Canceled != CanceledStatus.True))
 
             {
@@ -1254,7 +1254,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
             // Only direct children are checked here, not grandchildren.
             foreach (clsLineItem lineItem in LineItems)
             {
-                if ((lineItem.ConfiguratorType == ConfiguratorTypes.Paradigm) && (lineItem.IsPKGenerated == false) &&
+                if ((lineItem.ConfiguratorType == ConfiguratorTypes.WindowAndDoor) && (lineItem.IsPKGenerated == false) &&
                     (lineItem.LeadTime == LeadTimeStatic.LEAD_TIME_NOT_CALCULATED) && (lineItem.Deleted == false) && (lineItem.Canceled != CanceledStatus.True))
                 {
                     return false;

@@ -938,12 +938,12 @@ namespace ZALDETIA.CommonLibrary.Quotation
             {
                 foreach (clsLineItem pLI in pLIM.LineItems)
                 {
-                    if (pLI.ConfiguratorType == ConfiguratorTypes.Standard && !pLI.IsPKGenerated && 
+                    if (pLI.ConfiguratorType == ConfiguratorTypes.WindowAndDoor && !pLI.IsPKGenerated && 
                         pLI.LeadTime == LeadTimeStatic.LEAD_TIME_NOT_CALCULATED && !pLI.Deleted && pLI.Canceled != CanceledStatus.True)
                         return false;
                     foreach (clsLineItem pMLI in pLI.LineItems)
                     {
-                        if (pMLI.ConfiguratorType == ConfiguratorTypes.Standard && !pMLI.IsPKGenerated && 
+                        if (pMLI.ConfiguratorType == ConfiguratorTypes.WindowAndDoor && !pMLI.IsPKGenerated && 
                             pMLI.LeadTime == LeadTimeStatic.LEAD_TIME_NOT_CALCULATED && !pMLI.Deleted && pMLI.Canceled != CanceledStatus.True)
                             return false;
                     }

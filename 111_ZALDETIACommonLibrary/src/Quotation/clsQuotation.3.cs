@@ -956,7 +956,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
                 clsLineItem line = linesToCheck.Pop();
 
                 // If the line has a dealer price override or is not a standard line, skip the (rest of the) loop and continue to the next line item (if available)
-                if (line.ConfiguratorType != ConfiguratorTypes.Standard || line.OverrideDealerPrice)
+                if (line.ConfiguratorType != ConfiguratorTypes.WindowAndDoor || line.OverrideDealerPrice)
                 {
                     continue;
                 }

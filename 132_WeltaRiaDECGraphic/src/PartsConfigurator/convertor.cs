@@ -211,7 +211,7 @@ namespace WeltaRia.DecGraphic.PartsConfigurator
                 // Configurable parts are cleared of this configurator's identity so they are not
                 // tied to it.
                 oLI.ConfiguratorID = System.Guid.Empty;
-                oLI.ConfiguratorType = ConfiguratorTypes.Unknown;
+                oLI.ConfiguratorType = ConfiguratorTypes.ErrorCode;
                 oLIM.ProductKnowledgeVer = 0;
                 oLIM.ConfiguratorID = System.Guid.Empty;
                 oLIM.ConfiguratorVersion = System.Guid.Empty;

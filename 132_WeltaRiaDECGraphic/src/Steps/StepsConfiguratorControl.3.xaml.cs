@@ -626,7 +626,7 @@ namespace WeltaRia.DECGraphic.Steps
                         if (CanRecordPerformanceData)
                         {
                             PerformanceData.OperationType operationType = applyLineDefaults.Value ? PerformanceData.OperationType.BuildFromDefaults : PerformanceData.OperationType.CompleteQuickly;
-                            PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(operationType, true, ConfiguratorTypes.DEC, 1, true, this.WindowGroup.DataAccess.CurrentBrandID);
+                            PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(operationType, true, ConfiguratorTypes.WindowAndDoor, 1, true, this.WindowGroup.DataAccess.CurrentBrandID);
                         }
                         if (applyLineDefaults.Value && _configInfo.UserConfigurationChanges != null)
                         {

@@ -73,11 +73,11 @@ namespace WeltaRia.DECGraphic.Steps
                 // then log a duration measured from year 1, so nothing is written.
                 if (this.ConfigurationStartTime != DateTime.MinValue)
                 {
-                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(this.ConfigurationStartTime, now, TimedInfoOperation.Configurator, true, ConfiguratorTypes.DEC, Windowset.GetIdentifierForWindowSetList(this.WindowGroup.WindowSets), this._configInfo.ConfiguratorAppObject.ConfiguratorSessionID, true, new int?(this.WindowGroup.DataAccess.CurrentBrandID));
+                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(this.ConfigurationStartTime, now, TimedInfoOperation.Configurator, true, ConfiguratorTypes.WindowAndDoor, Windowset.GetIdentifierForWindowSetList(this.WindowGroup.WindowSets), this._configInfo.ConfiguratorAppObject.ConfiguratorSessionID, true, new int?(this.WindowGroup.DataAccess.CurrentBrandID));
                     // An edit session gets a second, edit-specific record covering the same time
                     // span, on top of the general configurator record.
                     if (this.Context == ConfigurationSessionContexts.EditQuote)
-                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(this.ConfigurationStartTime, now, TimedInfoOperation.ConfiguratorEditLine, true, ConfiguratorTypes.DEC, Windowset.GetIdentifierForWindowSetList(this.WindowGroup.WindowSets), this._configInfo.ConfiguratorAppObject.ConfiguratorSessionID, true, new int?(this.WindowGroup.DataAccess.CurrentBrandID));
+                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(this.ConfigurationStartTime, now, TimedInfoOperation.ConfiguratorEditLine, true, ConfiguratorTypes.WindowAndDoor, Windowset.GetIdentifierForWindowSetList(this.WindowGroup.WindowSets), this._configInfo.ConfiguratorAppObject.ConfiguratorSessionID, true, new int?(this.WindowGroup.DataAccess.CurrentBrandID));
                 }
             }
             this.CloseConfigurator();

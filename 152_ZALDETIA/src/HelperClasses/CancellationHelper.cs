@@ -50,7 +50,7 @@ public static class CancellationHelper
     public static bool CheckCanceledLinesForActiveAppointments(clsQuotation quote, CanceledStatus canceledStatus, clsApplicationObject appObject, List<clsLineItemMaster> linesToProcess, bool? lineListHasServiceLines)
     {
         bool? hasActiveAppointments = null;
-        if (canceledStatus == CanceledStatus.Canceled)
+        if (canceledStatus == CanceledStatus.True)
         {
             if (lineListHasServiceLines == null)
             {
@@ -60,7 +60,7 @@ public static class CancellationHelper
                     {
                         foreach (clsLineItem li in lim)
                         {
-                            if (li.Canceled == CanceledStatus.Canceled && li.ConfiguratorType == ConfiguratorTypes.Services)
+                            if (li.Canceled == CanceledStatus.True && li.ConfiguratorType == ConfiguratorTypes.Services)
                             {
                                 lineListHasServiceLines = true;
                                 break;

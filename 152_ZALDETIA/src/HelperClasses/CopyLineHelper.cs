@@ -49,7 +49,7 @@ namespace ZALDETIA.HelperClasses
          if (!calledFromPurchaseView)
          {
             //read only   //Canceled  & deleted are the same thing
-            if (inReadOnlyMode || (lineItem != null && (lineItem.Canceled == CanceledStatus.Canceled || lineItem.Deleted)))
+            if (inReadOnlyMode || (lineItem != null && (lineItem.Canceled == CanceledStatus.True || lineItem.Deleted)))
                return false;
 
             //If this is a vendor line not child quote and not a returned lim also Not Contract Adj, need to check against unresovled or dealer only

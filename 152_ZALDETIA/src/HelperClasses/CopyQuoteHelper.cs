@@ -337,7 +337,7 @@ namespace ZALDETIA.HelperClasses
                 // A line with zero quantity and zero order quantity counts as not copyable. On a
                 // quote that started as a PO, a purchasable line with a zero order quantity also
                 // counts.
-                if (li.Deleted || li.Canceled == CanceledStatus.Canceled || (li.Quantity == 0 && li.POLineItem.OrderQty == 0) || //canceled and deleted lines are not copied
+                if (li.Deleted || li.Canceled == CanceledStatus.True || (li.Quantity == 0 && li.POLineItem.OrderQty == 0) || //canceled and deleted lines are not copied
                      (quote.StartedAsPO && !PurchaseQuantityAlwaysZero(li) && li.POLineItem != null && li.POLineItem.OrderQty == 0)) //lines that start as a PO but have no purchase quantity are not copied
                 {
                     hasDeletedOrCanceledLine = true;
@@ -495,8 +495,8 @@ namespace ZALDETIA.HelperClasses
                     }
                 }
             }
-            // The status is set to Template whether or not any lines were relinked.
-            copyQuoteOption.Status = QuoteStatus.Template; //reset quote status to template, that's the intent
+            // The status is set to QuoteTemplate whether or not any lines were relinked.
+            copyQuoteOption.Status = QuoteStatus.QuoteTemplate; //reset quote status to template, that's the intent
 
             return new ContractAdjustmentInfo(appObject) {QuoteToAdjust = copyQuoteTemplate, ChildQuote = copyQuoteOption, LISelectSetup = {SaveWithNoRows = true, ReadOnlyIfOrdered = false}}; //set up quote information needed for contract adjustment form
         }

@@ -64,7 +64,7 @@ namespace ZALDETIA.HelperClasses
             {
                 // The first line item's configurator type stands for the whole edited master.
                 ConfiguratorTypes configuratorType = ((clsLineItem)editedLIM.LineItems[0]).ConfiguratorType;
-                if (configuratorType == ConfiguratorTypes.Standard)
+                if (configuratorType == ConfiguratorTypes.WindowAndDoor)
                 {
                     foreach (clsLineItemMaster lineItemMaster in quote.LineItemMasters)
                     {
@@ -295,7 +295,7 @@ namespace ZALDETIA.HelperClasses
                 {
                     AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(
                         findAndReplace ? OperationType.GlobalChangePromptRead : OperationType.GlobalChangeQuick, true,
-                        ConfiguratorTypes.None, null, false, string.Empty, brand);
+                        ConfiguratorTypes.NoConfigurator, null, false, string.Empty, brand);
                 }
             }
         }
@@ -518,26 +518,26 @@ namespace ZALDETIA.HelperClasses
             {
                 switch (lim.UseablePermission)
                 {
-                    case UseablePermissions.FilteredRemove:
+                    case UseablePermissions.NotValidForProductGroup:
                         sMessage = Resources.Strings.ThisLineMustBeRemovedDueToProductGroupFiltering;
 
                         OverrideProductGroupFailMessageParamInfo msgOverrideProductGroupFailMessageParams
                              = new OverrideProductGroupFailMessageParamInfo(sMessage, lim);
 
-                        // The hook may replace the message only for the FilteredRemove case.
+                        // The hook may replace the message only for the NotValidForProductGroup case.
                         if (programmingPoints.OverrideProductGroupFailMessage(msgOverrideProductGroupFailMessageParams))
                         {
                             sMessage = msgOverrideProductGroupFailMessageParams.Message;
                         }
 
                         break;
-                    case UseablePermissions.FilteredPrompt:
+                    case UseablePermissions.PricingNotValid:
                         sMessage = Resources.Strings.ThisLineMustBeRemovedDueToInvalidPricingInfo;
                         break;
-                    case UseablePermissions.Filtered:
+                    case UseablePermissions.NotValidForStartStopDate:
                         sMessage = Resources.Strings.ThisLineMustBeRemovedDueToDateFiltering;
                         break;
-                    case UseablePermissions.All:
+                    case UseablePermissions.Valid:
                         // nothing to do
                         break;
                     default:

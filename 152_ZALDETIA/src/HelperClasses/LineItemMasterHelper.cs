@@ -54,7 +54,7 @@ namespace ZALDETIA.HelperClasses
             // null master or a null item list throws here.
             foreach (clsLineItem line in lineItemMaster.LineItems)
             {
-                if (line.Canceled != CanceledStatus.Canceled) { bAllLinesCancelled = false; }
+                if (line.Canceled != CanceledStatus.True) { bAllLinesCancelled = false; }
                 if (!line.Deleted) { bAllLinesDeleted = false; }
                 // Stops as soon as both flags are false, because neither can turn true again.
                 if (bAllLinesCancelled == false && bAllLinesDeleted == false) { break; }
@@ -193,11 +193,11 @@ namespace ZALDETIA.HelperClasses
             if (LineCanBeCanceledReactive(lim, lineCancelParams, cancelFee))
             {
                 var newQuantity = 0f;
-                if (lineCancelParams.CancelledStatus == CanceledStatus.NotCanceled) { newQuantity = 1f; }
+                if (lineCancelParams.CancelledStatus == CanceledStatus.False) { newQuantity = 1f; }
 
                 // The fee line is added before the quantities are zeroed and before the cancel
                 // hooks run. If a hook refuses below, the fee line stays on the quote.
-                if (cancelFee && lineCancelParams.CancelledStatus == CanceledStatus.Canceled)
+                if (cancelFee && lineCancelParams.CancelledStatus == CanceledStatus.True)
                 {
                     // A cancel fee needs either the fee dialog or a preset fee. Without one of
                     // them the cancel is refused before anything changes.
@@ -233,7 +233,7 @@ namespace ZALDETIA.HelperClasses
                 }
 
                 var litemcBefore = new BeforeLineItemCancelParameters(lineCancelParams.Quote, lim, lineCancelParams.AppObject, lineCancelParams.SecondMeasure, lineCancelParams.SuppressUI);
-                if (lineCancelParams.CancelledStatus == CanceledStatus.Canceled)
+                if (lineCancelParams.CancelledStatus == CanceledStatus.True)
                 {
                     // A refusal from a Before hook returns false after the quantities may already
                     // have been changed above.
@@ -242,7 +242,7 @@ namespace ZALDETIA.HelperClasses
                         return false;
                     }
                 }
-                else if (lineCancelParams.CancelledStatus == CanceledStatus.NotCanceled && 
+                else if (lineCancelParams.CancelledStatus == CanceledStatus.False && 
                     !lineCancelParams.ProgrammingPoints.BeforeLineItemUncancel(litemcBefore))
                 {
                     return false;
@@ -252,7 +252,7 @@ namespace ZALDETIA.HelperClasses
                 // A programming point can turn a non-customer cancel into a hard delete; the
                 // caller sees this through HardDeleted.
                 if (!lineCancelParams.CustomerCancel &&
-                    lineCancelParams.CancelledStatus == CanceledStatus.Canceled &&
+                    lineCancelParams.CancelledStatus == CanceledStatus.True &&
                     lineCancelParams.ProgrammingPoints.LineItemCancelCanDelete(lineItemParams))
                 {
                     DeleteItemGuts(lineCancelParams.Quote, lim, false, lineCancelParams.AppObject.AppConfig.ResetNumberAfterDelete);
@@ -269,12 +269,12 @@ namespace ZALDETIA.HelperClasses
                 var litemc = new AfterLineItemCancelParameters(lineCancelParams.Quote, lineCancelParams.LIM, lineCancelParams.AppObject, lineCancelParams.SecondMeasure, lineCancelParams.SuppressUI);
                 // Cancel returns true even if AfterLineItemCancel returns false. Only the uncancel
                 // path honours its After hook's result.
-                if (lineCancelParams.CancelledStatus == CanceledStatus.Canceled)
+                if (lineCancelParams.CancelledStatus == CanceledStatus.True)
                 {
                     lineCancelParams.ProgrammingPoints.AfterLineItemCancel(litemc);
 					return true;
 				}
-                else if (lineCancelParams.CancelledStatus == CanceledStatus.NotCanceled && !lineCancelParams.ProgrammingPoints.AfterLineItemUncancel(litemc))
+                else if (lineCancelParams.CancelledStatus == CanceledStatus.False && !lineCancelParams.ProgrammingPoints.AfterLineItemUncancel(litemc))
                 {
                     return false;
                 }
@@ -299,7 +299,7 @@ namespace ZALDETIA.HelperClasses
                     case ConfiguratorTypes.User when !cancelParams.AppObject.User.ValidateSecurity("CustomLineItem"):
                         cancelParams.FailureMessage = Strings.PermissionDenied;
                         return false;
-                    case ConfiguratorTypes.Service
+                    case ConfiguratorTypes.ServiceOrder
                         when !cancelParams.AppObject.User.Manufacturer:
                         cancelParams.FailureMessage = Strings.PermissionDenied;
                         return false;
@@ -365,7 +365,7 @@ namespace ZALDETIA.HelperClasses
                     CustomerListPrice = cancelFee,
                     CustomerExtendedPrice = cancelFee,
                     ListPrice = cancelFee, //this serves as the internal price so that this amount will come through on MAV reporting, etc
-                    ConfiguratorType = ConfiguratorTypes.CancelFee,
+                    ConfiguratorType = ConfiguratorTypes.CancellationFee,
                     Description = "Cancellation Fee for line " + lim.NumberForDisplay,
                     Number = -1
                 };
@@ -410,13 +410,13 @@ namespace ZALDETIA.HelperClasses
 
             // The vendor-independent flag is set only for a customer cancel. Any other call,
             // uncancel included, clears it on the whole subtree.
-            if ((cancelledStatus == CanceledStatus.Canceled) & customerCancel)
+            if ((cancelledStatus == CanceledStatus.True) & customerCancel)
             {
-                oLI.VendorIndependentCanceled = CanceledStatus.Canceled;
+                oLI.VendorIndependentCanceled = CanceledStatus.True;
             }
             else
             {
-                oLI.VendorIndependentCanceled = CanceledStatus.NotCanceled;
+                oLI.VendorIndependentCanceled = CanceledStatus.False;
             }
 
             foreach (clsLineItem childOLI in oLI.LineItems)
@@ -429,7 +429,7 @@ namespace ZALDETIA.HelperClasses
         {
             // Touch-time service lines are repriced instead of just having their quantity set.
             // Branch lines keep their quantity, but their children are still visited.
-            if (oLI.ConfiguratorType == ConfiguratorTypes.Service && appObject.AppConfig.TouchTimeConfiguration.Enabled)
+            if (oLI.ConfiguratorType == ConfiguratorTypes.ServiceOrder && appObject.AppConfig.TouchTimeConfiguration.Enabled)
             {
                 ServiceLineChangeQuantity(oLI, lim, quantity, appObject, quote);
             }
@@ -453,7 +453,7 @@ namespace ZALDETIA.HelperClasses
             float newQuantity = lim.Quantity;
             foreach (clsLineItem oLIChild in lim.LineItems)
             {
-                if ((oLIChild.ConfiguratorType == ConfiguratorTypes.Service) && appObject.AppConfig.TouchTimeConfiguration.Enabled)
+                if ((oLIChild.ConfiguratorType == ConfiguratorTypes.ServiceOrder) && appObject.AppConfig.TouchTimeConfiguration.Enabled)
                 {
                     ServiceLineChangeQuantity(oLIChild, lim, newQuantity, appObject, quote);
                 }
@@ -464,7 +464,7 @@ namespace ZALDETIA.HelperClasses
         {
             foreach (clsLineItem oLIChild in lim.LineItems)
             {
-                if ((oLIChild.ConfiguratorType == ConfiguratorTypes.Service) && appObject.AppConfig.TouchTimeConfiguration.Enabled)
+                if ((oLIChild.ConfiguratorType == ConfiguratorTypes.ServiceOrder) && appObject.AppConfig.TouchTimeConfiguration.Enabled)
                 {
                     ServiceLineChangeQuantity(oLIChild, lim, newQuantity, appObject, quote);
                 }
@@ -808,7 +808,7 @@ namespace ZALDETIA.HelperClasses
             var allCanceledDeleted = (lim.LineItems.Count != 0);
             foreach (clsLineItem oLI in lim.LineItems)
             {
-                if (oLI.Canceled != CanceledStatus.Canceled && !oLI.Deleted)
+                if (oLI.Canceled != CanceledStatus.True && !oLI.Deleted)
                 {
                     allCanceledDeleted = false;
                     break;
@@ -877,7 +877,7 @@ namespace ZALDETIA.HelperClasses
             if (quote.FirstOrderDate != DateTime.MinValue && !appObject.AppConfig.CanDeleteLinesAfterOrdering && !appObject.User.ValidateSecurity("CanEditHeldOrders"))
             {
                 //See if this is a brand new line which can be deleted after an order
-                if (li == null || li.ConfiguratorType != ConfiguratorTypes.Service || li.UserContext != UserContexts.Dealer)
+                if (li == null || li.ConfiguratorType != ConfiguratorTypes.ServiceOrder || li.UserContext != UserContexts.Dealer)
                 {
                     // newLineItemMasters must not be null once this branch is reached.
                     if (!newLineItemMasters.Contains(lim.LineItemMasterID))
@@ -890,7 +890,7 @@ namespace ZALDETIA.HelperClasses
             //Test delete for each individual line item
             //TFS#39276: For non-charge/service lines, we want to test the delete for any of the lines, cuz
             //a bom could contain both user and non-user context lines
-            if (li == null || li.ConfiguratorType != ConfiguratorTypes.Service)
+            if (li == null || li.ConfiguratorType != ConfiguratorTypes.ServiceOrder)
             {
                 foreach (clsLineItem subLine in lim.LineItems)
                 {
@@ -933,7 +933,7 @@ namespace ZALDETIA.HelperClasses
                     //Service lines should only be deleted in their UserContext
                     if (li.UserContext != user.UserContext)
                     {
-                        if (li.ConfiguratorType == ConfiguratorTypes.Service ||
+                        if (li.ConfiguratorType == ConfiguratorTypes.ServiceOrder ||
                             li.ConfiguratorType == ConfiguratorTypes.ChargeLine)
                         {
                             return false;
@@ -1015,7 +1015,7 @@ namespace ZALDETIA.HelperClasses
             // a BOM containing such an item does not count.
             var isServiceLine = (line.ConfiguratorID == Guid.Empty &&
                                  line.LineItems.Count == 1 &&
-                                 ((clsLineItem)line.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Service);
+                                 ((clsLineItem)line.LineItems[0]).ConfiguratorType == ConfiguratorTypes.ServiceOrder);
 
             return isServiceLine;
         }

@@ -195,8 +195,8 @@ namespace ZALDETIA.HelperClasses
 					clsLineItem oLine = (clsLineItem) oMaster.LineItems[nLine];
 
 					// Make sure it is requesting a ConfiguratorType of 0
-					if ((oLine.ConfiguratorType == ConfiguratorTypes.ParadigmConfigurator) && 
-						(oLine.Canceled == CanceledStatus.NotCanceled))
+					if ((oLine.ConfiguratorType == ConfiguratorTypes.WindowAndDoor) && 
+						(oLine.Canceled == CanceledStatus.False))
 					{
 						// Make sure it has a data field that matches the rule definition
 						foreach (SetupChargeRule oRule in rules)

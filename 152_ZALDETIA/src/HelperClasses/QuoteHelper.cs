@@ -179,7 +179,7 @@ namespace ZALDETIA.HelperClasses
                 {
                     // Do nothing if the user is a manufacturer and can modify Ack'd quotes
                 }
-                else if (quoteCanceledStatus == CanceledStatus.Canceled)
+                else if (quoteCanceledStatus == CanceledStatus.True)
                 {
                     message = Strings.ThisQuoteHasBeenCanceledAnyChangesYouMakeWillNotBeAbleToBeSavedThisQuoteIsReadOnly;
 
@@ -371,7 +371,7 @@ namespace ZALDETIA.HelperClasses
                 case QuoteStatus.Canceled:
                     // This blocks un-canceling through a save: a quote that was canceled and is
                     // now marked not canceled cannot be saved.
-                    if (previousCanceledStatus == CanceledStatus.Canceled && newCanceledStatus == CanceledStatus.NotCanceled)
+                    if (previousCanceledStatus == CanceledStatus.True && newCanceledStatus == CanceledStatus.False)
                     {
                         qcbs = false;
                     }

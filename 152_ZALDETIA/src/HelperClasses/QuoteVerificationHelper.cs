@@ -334,7 +334,7 @@ namespace ZALDETIA.HelperClasses
                     if (m_eMode == QuoteVerificationMode.ClientApplication)
                     {
                         bool bSuccess = false;
-                        // A PendAction other than Certify, Engineer or Order leaves bSuccess
+                        // A PendAction other than Certify, Engineer or Ordered leaves bSuccess
                         // false, which takes the rollback path. The matching delegate must have
                         // been supplied to the client constructor, because it is called without a
                         // null check.
@@ -489,10 +489,10 @@ namespace ZALDETIA.HelperClasses
                 case QuoteStatus.Engineer:
                     return m_oAppConfig.RequireQuoteVerificationForQuoteEngineer;
 
-                case QuoteStatus.Order:
+                case QuoteStatus.Ordered:
                     return m_oAppConfig.RequireQuoteVerificationForQuoteOrder;
 
-                // Statuses other than Certify, Engineer and Order never require verification.
+                // Statuses other than Certify, Engineer and Ordered never require verification.
                 default:
                     return false;
             }
@@ -526,7 +526,7 @@ namespace ZALDETIA.HelperClasses
                     bRequireQuoteVerificationForCurrentMode = m_oAppConfig.RequireQuoteVerificationForQuoteEngineer;
                     break;
 
-                case QuoteStatus.Order:
+                case QuoteStatus.Ordered:
                     bRequireQuoteVerificationForCurrentMode = m_oAppConfig.RequireQuoteVerificationForQuoteOrder;
                     break;
             }
@@ -606,7 +606,7 @@ namespace ZALDETIA.HelperClasses
         {
             QuoteVerificationPendingActions ePendingAction;
 
-            // Only Certify, Engineer and Order map to a pending action. For any other status,
+            // Only Certify, Engineer and Ordered map to a pending action. For any other status,
             // false is returned and no hold is created.
             switch (PendingStatus)
             {
@@ -616,7 +616,7 @@ namespace ZALDETIA.HelperClasses
                 case QuoteStatus.Engineer:
                     ePendingAction = QuoteVerificationPendingActions.EngineerQuote;
                     break;
-                case QuoteStatus.Order:
+                case QuoteStatus.Ordered:
                     ePendingAction = QuoteVerificationPendingActions.OrderQuote;
                     break;
                 default:

@@ -74,7 +74,7 @@ public class SpecialOrderHelper
                 else if (line.specialOrderStatus != SpecialOrderStatus.ResubmitEngineering
                          && line.specialOrderStatus != SpecialOrderStatus.InEngineering
                          && lineItemMaster.LastEngineeringTime != DateTime.MinValue
-                         && line.Canceled != CanceledStatus.Canceled)
+                         && line.Canceled != CanceledStatus.True)
                 {
                     return false;
                 }

@@ -47,7 +47,7 @@ namespace ZALDETIA.HelperClasses {
 				}
 
 				reOrderEnabled = true;
-				if (quote.Status == QuoteStatus.Order) {
+				if (quote.Status == QuoteStatus.Ordered) {
 					// A clean, already-ordered quote with no book date after the order date and a
 					// PO status other than 3 can be reordered only when the vendor forces a
 					// reorder.
@@ -152,7 +152,7 @@ namespace ZALDETIA.HelperClasses {
 								status = false;
 								break;
 
-							case QuoteStatus.Order:
+							case QuoteStatus.Ordered:
 								if (appObject.User.ValidateSecurity("ReOrderQuote")) {
 									if (DisableOrderDueToLineColor(appObject, quote)) {
 										disableOrder = true;
@@ -174,7 +174,7 @@ namespace ZALDETIA.HelperClasses {
 								break;
 
 							case QuoteStatus.Shipped:
-								if (quote.PreviousCancelledStatus == CanceledStatus.Canceled && quote.Cancled == CanceledStatus.NotCanceled && appObject.User.ValidateSecurity("order")) {
+								if (quote.PreviousCancelledStatus == CanceledStatus.True && quote.Cancled == CanceledStatus.False && appObject.User.ValidateSecurity("order")) {
 									ApplyLineColorToOrderEnabled(appObject, quote, ref result, ref disableOrder);
 								}
 								break;
@@ -529,7 +529,7 @@ namespace ZALDETIA.HelperClasses {
 
 		public static bool NeedRunLeadTimeForShipDate(clsApplicationObject appObject, clsQuotation quote, clsLineItem line) {
 			if (appObject.AppConfig.UseShipDateRestrictions) {
-				if ((appObject.AppConfig.ShipDateRestrictionOnLeadTimes && line.ConfiguratorType == ConfiguratorTypes.Configurator && !line.IsPKGenerated && line.LeadTime == -1 && line.Canceled == CanceledStatus.NotCanceled) || ((appObject.AppConfig.ShipDateRestrictionOnInsufficientInventory || appObject.AppConfig.ShipDateRestrictionOnExceededProductionCapacity || appObject.AppConfig.UseShippingCalendar) && quote.ShipDateLocked)) {
+				if ((appObject.AppConfig.ShipDateRestrictionOnLeadTimes && line.ConfiguratorType == ConfiguratorTypes.Configurator && !line.IsPKGenerated && line.LeadTime == -1 && line.Canceled == CanceledStatus.False) || ((appObject.AppConfig.ShipDateRestrictionOnInsufficientInventory || appObject.AppConfig.ShipDateRestrictionOnExceededProductionCapacity || appObject.AppConfig.UseShippingCalendar) && quote.ShipDateLocked)) {
 					// A rush quote skips these restrictions when the configuration setting or the
 					// user permission allows it.
 					if (!appObject.AppConfig.RushOverridesShipDateRestrictions && !appObject.User.ValidateSecurity("RushOverridesShipDateRestrictions") || !quote.Rush) {
@@ -978,11 +978,11 @@ namespace ZALDETIA.HelperClasses {
 					}
 				}
 
-				// A quote already in Order status in Remote separation mode must reach the
+				// A quote already in Ordered status in Remote separation mode must reach the
 				// configured authorization endpoint before it can be reordered. Any exception from
 				// that request, including an invalid base address, counts as a connectivity
 				// failure.
-				if (rc && quote.Status == QuoteStatus.Order) {
+				if (rc && quote.Status == QuoteStatus.Ordered) {
 					if (appObject.AppConfig.SeparationMode == CommonLibrary.SeparationMode.SeparationMode.Remote) {
 						if (!string.IsNullOrEmpty(appObject.AppConfig.CalnoVioAuthApiPath) || !appObject.AppConfig.WebCPEnabled) {
 							var bSuccess = true;
@@ -1162,7 +1162,7 @@ namespace ZALDETIA.HelperClasses {
 						if (li.StartShipDate == DateTime.MinValue && li.StopShipDate == DateTime.MinValue) {
 							continue;
 						}
-						if (li.Canceled == CanceledStatus.Canceled || li.Deleted) {
+						if (li.Canceled == CanceledStatus.True || li.Deleted) {
 							continue;
 						}
 						if (li.POLineItem != null && li.POLineItem.OrderQty <= 0) {
@@ -1275,7 +1275,7 @@ namespace ZALDETIA.HelperClasses {
 			bool rc = true;
 
 			foreach (clsLineItem line in lines) {
-				if (line.SpecialOrderUnit && line.SpecialOrderChangesNotApproved != null && line.SpecialOrderChangesNotApproved.Trim().Length > 0 && !line.Deleted && line.Canceled != CanceledStatus.Canceled) {
+				if (line.SpecialOrderUnit && line.SpecialOrderChangesNotApproved != null && line.SpecialOrderChangesNotApproved.Trim().Length > 0 && !line.Deleted && line.Canceled != CanceledStatus.True) {
 					rc = false;
 					break;
 				}
@@ -1304,7 +1304,7 @@ namespace ZALDETIA.HelperClasses {
 						}
 
 						// Deleted and cancelled special-order lines never require engineering.
-						if (line.Deleted || line.Canceled == CanceledStatus.Canceled) {
+						if (line.Deleted || line.Canceled == CanceledStatus.True) {
 							continue;
 						}
 
@@ -1448,7 +1448,7 @@ namespace ZALDETIA.HelperClasses {
 					// certified or in one of the order-type statuses listed here.
 					if (quote.Status != ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Certified
 					    && !appObject.User.Manufacturer
-						&& quote.Status != ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Order
+						&& quote.Status != ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Ordered
 						&& quote.Status != ZALDETIA.CommonLibrary.Quotation.QuoteStatus.SpecialPending
 						&& quote.Status != ZALDETIA.CommonLibrary.Quotation.QuoteStatus.OrderHeld
 						&& quote.Status != ZALDETIA.CommonLibrary.Quotation.QuoteStatus.OnCreditHold
@@ -1474,7 +1474,7 @@ namespace ZALDETIA.HelperClasses {
 
 				// A certified quote that has unsaved changes cannot be ordered, because the
 				// certificate no longer matches it.
-				if (isDirty == DirtyStatus.Dirty && quote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Certified) {
+				if (isDirty == DirtyStatus.Heavy && quote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Certified) {
 					return new InvalidQuoteMessage(new ValidQuoteResult() { IsValid = false }, ZALDETIA.HelperClasses.Resources.Strings.ThisCertifiedQuotationHasBeenModifiedItCannotBeOrderedWithTheModificationsItMustBeReCertified, ErrorTypes.HardStop, false);
 				}
 			}
@@ -1524,7 +1524,7 @@ namespace ZALDETIA.HelperClasses {
 			return (
 				!appConfig.CertifyVisible
 				|| quote.Status == CommonLibrary.Quotation.QuoteStatus.Quote
-				|| quote.Status == CommonLibrary.Quotation.QuoteStatus.Order
+				|| quote.Status == CommonLibrary.Quotation.QuoteStatus.Ordered
 				|| quote.Status == CommonLibrary.Quotation.QuoteStatus.SpecialPending
 				|| quote.Status == CommonLibrary.Quotation.QuoteStatus.OrderHeld
 				|| quote.Status == CommonLibrary.Quotation.QuoteStatus.OnCreditHold
@@ -1543,7 +1543,7 @@ namespace ZALDETIA.HelperClasses {
 			if (appObject.AppConfig.EnablePriceBooks) {
 				System.DateTime priceBookDate = programmingPoints.GetPriceBookEffectiveDate(new GetPriceBookEffectiveDateParams(appObject, quote, isInOrderFlow));
 
-				if (isInOrderFlow || quote.Status != QuoteStatus.Order) {
+				if (isInOrderFlow || quote.Status != QuoteStatus.Ordered) {
 					if (quote.PriceBook != 0) {
 						clsPriceBook priceBook = appObject.DataAccess.GetPriceBookObject(quote.PriceBook);
 						// The price book must exist and its range must include the effective date,
@@ -1592,10 +1592,10 @@ namespace ZALDETIA.HelperClasses {
 					if (appObject.AppConfig.CertifyVisible) {
 						// When certification is visible, a quote that has ever been ordered skips
 						// a new server product key if SkipPKUpdateOnReOrder is set.
-						skipPKUpdateForThisScenario = (quote.Status == QuoteStatus.Order && appObject.AppConfig.SkipPKUpdateOnReOrder) || (quote.Status == QuoteStatus.OrderHeld && appObject.AppConfig.SkipPKUpdateOnHeldOrders) || (appObject.AppConfig.SkipPKUpdateOnReOrder ? quote.FirstOrderDate != DateTime.MinValue : false);
+						skipPKUpdateForThisScenario = (quote.Status == QuoteStatus.Ordered && appObject.AppConfig.SkipPKUpdateOnReOrder) || (quote.Status == QuoteStatus.OrderHeld && appObject.AppConfig.SkipPKUpdateOnHeldOrders) || (appObject.AppConfig.SkipPKUpdateOnReOrder ? quote.FirstOrderDate != DateTime.MinValue : false);
 					}
 					else {
-						skipPKUpdateForThisScenario = (quote.Status == QuoteStatus.Order && appObject.AppConfig.SkipPKUpdateOnReOrder) || (quote.Status == QuoteStatus.OrderHeld && appObject.AppConfig.SkipPKUpdateOnHeldOrders);
+						skipPKUpdateForThisScenario = (quote.Status == QuoteStatus.Ordered && appObject.AppConfig.SkipPKUpdateOnReOrder) || (quote.Status == QuoteStatus.OrderHeld && appObject.AppConfig.SkipPKUpdateOnHeldOrders);
 					}
 				}
 
@@ -1610,13 +1610,13 @@ namespace ZALDETIA.HelperClasses {
 				bool skipPKUpdateForThisScenario = false;
 				if (location == UpdateLocations.fromOrderFlow) {
 					if (appObject.AppConfig.CertifyVisible) {
-						skipPKUpdateForThisScenario = (quote.Status == QuoteStatus.Order && appObject.AppConfig.SkipPKUpdateOnReOrder) || (quote.Status == QuoteStatus.OrderHeld && appObject.AppConfig.SkipPKUpdateOnHeldOrders);
+						skipPKUpdateForThisScenario = (quote.Status == QuoteStatus.Ordered && appObject.AppConfig.SkipPKUpdateOnReOrder) || (quote.Status == QuoteStatus.OrderHeld && appObject.AppConfig.SkipPKUpdateOnHeldOrders);
 					}
 					else {
 						// When certification is not visible, any quote that has been ordered, and
 						// service orders edited with their original product key, also skip the
 						// line update.
-						skipPKUpdateForThisScenario = (quote.Status == QuoteStatus.Order && appObject.AppConfig.SkipPKUpdateOnReOrder) || (quote.Status == QuoteStatus.OrderHeld && appObject.AppConfig.SkipPKUpdateOnHeldOrders) || ((appObject.AppConfig.SkipPKUpdateOnReOrder && quote.FirstOrderDate != DateTime.MinValue) || (quote.ChildType == ChildQuoteTypes.ServiceOrder && appObject.AppConfig.EditServiceLinesWithOriginalPK));
+						skipPKUpdateForThisScenario = (quote.Status == QuoteStatus.Ordered && appObject.AppConfig.SkipPKUpdateOnReOrder) || (quote.Status == QuoteStatus.OrderHeld && appObject.AppConfig.SkipPKUpdateOnHeldOrders) || ((appObject.AppConfig.SkipPKUpdateOnReOrder && quote.FirstOrderDate != DateTime.MinValue) || (quote.ChildType == ChildQuoteTypes.ServiceOrder && appObject.AppConfig.EditServiceLinesWithOriginalPK));
 					}
 				}
 

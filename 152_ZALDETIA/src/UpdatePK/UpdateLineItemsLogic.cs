@@ -222,17 +222,17 @@ namespace ZALDETIA.UpdatePK
 			//for exceptions, so we don't have to call security over and over
 			CallConfigurator.EnsureAppObjectConfiguratorLatestVersionsSet(moAppObject);
 
-			ConfiguratorStruct oWindowConfigurator = configurators.Find(cs => cs.ConfiguratorType == (int)ConfiguratorTypes.Window);
+			ConfiguratorStruct oWindowConfigurator = configurators.Find(cs => cs.ConfiguratorType == (int)ConfiguratorTypes.WindowAndDoor);
 			PKBrandDependenciesList oPKDependenciesList = null;
 			if (moAppObject.LocalDataAccess != null)
 			{
 				// If no window configurator exists, PK version 0 is passed to the dependency
 				// lookup.
-				oPKDependenciesList = moAppObject.LocalDataAccess.GetPKDependencies((int)ConfiguratorTypes.Window, oWindowConfigurator?.PKVersion ?? 0, null as List<int>, false);
+				oPKDependenciesList = moAppObject.LocalDataAccess.GetPKDependencies((int)ConfiguratorTypes.WindowAndDoor, oWindowConfigurator?.PKVersion ?? 0, null as List<int>, false);
 			}
 			else
 			{
-				oPKDependenciesList = moAppObject.RemoteDataAccessSQL.GetPKDependencies((int)ConfiguratorTypes.Window, oWindowConfigurator?.PKVersion ?? 0, null as List<int>);
+				oPKDependenciesList = moAppObject.RemoteDataAccessSQL.GetPKDependencies((int)ConfiguratorTypes.WindowAndDoor, oWindowConfigurator?.PKVersion ?? 0, null as List<int>);
 			}
 
 			String ErrorMessage = String.Empty;
@@ -424,7 +424,7 @@ namespace ZALDETIA.UpdatePK
 									// leaves the configurator loop, so the skipped-text and
 									// pricing-summary code after the update block is not reached.
 									if (mbCheckProgrammingPoint
-										&& ConfigurationStructToUse.ConfiguratorType == (int)ConfiguratorTypes.Window
+										&& ConfigurationStructToUse.ConfiguratorType == (int)ConfiguratorTypes.WindowAndDoor
 										&& meReason == LineItemsOutOfDateReason.IsOutOfDate
 										&& !mainParams.AlwaysAllowPKUpdate
 										&& !ExistPKChangesForBrand(lim, mainParams.PKDependenciesList))
@@ -961,7 +961,7 @@ namespace ZALDETIA.UpdatePK
 
 			// Reads LineItems[0] without a check, so a successfully configured line must have at
 			// least one line item.
-			if (((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.Window && mainParams.CalculateLineDifferences)
+			if (((clsLineItem)lim.LineItems[0]).ConfiguratorType == ConfiguratorTypes.WindowAndDoor && mainParams.CalculateLineDifferences)
 			{
 				result.UpdateResults.AttributeChanges = UpdatePKBusinessLogic.UpdatePKBusinessLogic.GetAttributeChanges(oldLIM, lim, !mainParams.UseUpdatePKConfiguratorFunction);
 			}
@@ -1333,7 +1333,7 @@ namespace ZALDETIA.UpdatePK
 		private CallConfigurator CreateCallConfigurator()
 		{
 			// First find the window and door configurator.
-			Guid configuratorId = moAppObject.DataAccess.GetConfiguratorID(ConfiguratorTypes.Window);
+			Guid configuratorId = moAppObject.DataAccess.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor);
 
 			// Second, get the newest version of the window door configurator.
 			ConfiguratorStruct version = moAppObject.DataAccess.GetNewestVersion(configuratorId);

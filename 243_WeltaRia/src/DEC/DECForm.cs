@@ -202,7 +202,7 @@ namespace WeltaRia.DEC
             {
                 this.m_eDecResult = DecDialogResults.SwitchProductLineID;
                 this.m_sQuickCodeForSwitch = "TREEID" + oWindowSet.TreeID.ToString() + "|WSID" + oWindowSet.WSID.ToString();
-                this.m_TypeForSwitch = ConfiguratorTypes.PartsConfigurator;
+                this.m_TypeForSwitch = ConfiguratorTypes.Part;
                 this.DialogResult = DialogResult.Cancel;
             }
         }

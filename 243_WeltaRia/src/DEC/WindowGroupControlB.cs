@@ -885,7 +885,7 @@ namespace WeltaRia.DEC
                                 endDateTime,
                                 oWGPCParams.Operation,
                                 true /* because we're a window...and windows are responsible for height and width change etc...*/,
-                                ConfiguratorTypes.Windows /* ditto */,
+                                ConfiguratorTypes.WindowAndDoor /* ditto */,
                                 string.Empty,
                                 this.m_oConfigApp.ConfiguratorSessionID,
                                 false /* not normally the cause of a change */,

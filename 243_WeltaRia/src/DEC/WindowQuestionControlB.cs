@@ -2885,7 +2885,7 @@ namespace WeltaRia.DEC
                 }
                 // This reads oWS.DataAccess, so oWS must be set whenever performance recording is
                 // on.
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtStart, dtEnd, eOperation, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.Window, string.Empty, m_oConfigApp.ConfiguratorSessionID, false, oWS.DataAccess.CurrentBrandID);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtStart, dtEnd, eOperation, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor, string.Empty, m_oConfigApp.ConfiguratorSessionID, false, oWS.DataAccess.CurrentBrandID);
             }
         }
 

@@ -1007,7 +1007,7 @@ namespace WeltaRia.DEC
 								dtProcessStop,
 								oWindowsetPropChangedParams.Operation, 
 								true,
-								ConfiguratorTypes.DEC,
+								ConfiguratorTypes.WindowAndDoor,
 								string.Empty, 
 								m_oConfigApp.ConfiguratorSessionID,
 								false,

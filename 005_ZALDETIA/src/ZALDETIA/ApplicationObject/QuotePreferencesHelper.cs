@@ -178,9 +178,9 @@ namespace ZALDETIA.ApplicationObject
 					string clientSecXML = string.Empty;
 					string PreferencesXML = "";
 					if (appObject.LocalDataAccess == null)
-						PreferencesXML = appObject.RemoteDataAccessSQL.GetNewestVersion(appObject.RemoteDataAccessSQL.GetConfiguratorID(ConfiguratorTypes.Standard)).Preferences;
+						PreferencesXML = appObject.RemoteDataAccessSQL.GetNewestVersion(appObject.RemoteDataAccessSQL.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor)).Preferences;
 					else
-						PreferencesXML = appObject.LocalDataAccess.GetNewestVersion(appObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.Standard)).Preferences;
+						PreferencesXML = appObject.LocalDataAccess.GetNewestVersion(appObject.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor)).Preferences;
 
 					List<PreferenceGroup> oPreferenceGroups = PreferenceGroupHelper.LoadGroupLevelDataFromXml(PreferencesXML);
 					// The name list exists only when groups exist; an empty group list leaves it

@@ -310,7 +310,7 @@ namespace WeltaRia.WarmStart
 		internal static AWindowGroup NewWindowGroupFromWSID(ConfiguratorAppObject appObj, int WSID, IAppDataAccess brandDataAccess, bool screensRequired, ConfiguratorTypes? parentConfiguratorType)
 		{
 			var m_AppLogic = new AddFormBusinessLogic(new MultiBrandDataAccess(brandDataAccess), appObj, false);
-			var oWindowGroup = Convertor.GetNewWindowGroup(null, brandDataAccess, false, ConfiguratorTypes.Window, true);
+			var oWindowGroup = Convertor.GetNewWindowGroup(null, brandDataAccess, false, ConfiguratorTypes.WindowAndDoor, true);
 			var args = new WindowSetImages()
 			{
 				BrandID = brandDataAccess.CurrentBrandID,

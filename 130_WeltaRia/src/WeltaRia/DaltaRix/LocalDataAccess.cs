@@ -409,7 +409,7 @@ namespace WeltaRia.DaltaRix
                             oQuote.ShipDate = dtTemp;
                             break;
                         case "status":
-                            // An unparsable status falls back to Undefined instead of aborting the
+                            // An unparsable status falls back to None instead of aborting the
                             // update. Note that a number with no matching enum member is cast
                             // through unchanged and does not fall back.
                             try
@@ -418,7 +418,7 @@ namespace WeltaRia.DaltaRix
                             }
                             catch
                             {
-                                oQuote.Status = QuoteStatus.Undefined;
+                                oQuote.Status = QuoteStatus.None;
                             }
                             break;
                         case "totalfreightcharges":
@@ -500,10 +500,10 @@ namespace WeltaRia.DaltaRix
                 }
                 oLDA.EditQuote(oQuote, false);
                 // Runs only after EditQuote has already used oLDA, so the null test here cannot
-                // skip a save. The quote is flagged DIRTY_EDIT_REMOTE only when the quote cache is
+                // skip a save. The quote is flagged UploadToCache only when the quote cache is
                 // enabled. With the cache off, the edit is saved but no dirty bit is written.
                 if (oLDA != null && oLDA.QuoteCacheOptions.Enabled)
-                    oLDA.UpdateQuoteDirtyBit(oQuote.QuotationID, LocalQuoteDirtyBit.DIRTY_EDIT_REMOTE);
+                    oLDA.UpdateQuoteDirtyBit(oQuote.QuotationID, LocalQuoteDirtyBit.UploadToCache);
             }
             return true;
         }
@@ -573,7 +573,7 @@ namespace WeltaRia.DaltaRix
                     // This check mirrors UpdateQuoteXML, but the quote here is loaded with its
                     // line information and saved through the one-argument EditQuote overload.
                     if (oLDA.QuoteCacheOptions.Enabled)
-                        oLDA.UpdateQuoteDirtyBit(oQuote.QuotationID, LocalQuoteDirtyBit.DIRTY_EDIT_REMOTE);
+                        oLDA.UpdateQuoteDirtyBit(oQuote.QuotationID, LocalQuoteDirtyBit.UploadToCache);
                 }
                 return true;
             }

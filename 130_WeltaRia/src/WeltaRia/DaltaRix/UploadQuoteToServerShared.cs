@@ -63,7 +63,7 @@ namespace WeltaRia.DaltaRix
 				QueueBackgroundProcess queueBackgroundProcess = m_oLocalDataAccess.GetQuoteBackgroundProcess(quoteID, out quoteBackgroundProcessUserId, out quoteBackgroundProcessDirtyBit);
 				// Nothing is queued and the quote is no longer dirty, so there is nothing to
 				// upload. This counts as success, and the upload count is left alone.
-				if (queueBackgroundProcess == QueueBackgroundProcess.None && quoteBackgroundProcessDirtyBit != (int)LocalQuoteDirtyBit.Dirty)
+				if (queueBackgroundProcess == QueueBackgroundProcess.None && quoteBackgroundProcessDirtyBit != (int)LocalQuoteDirtyBit.UploadToServer)
 				{
 					msg = string.Format(IxnoLin.Strings.QuoteQuoteIdIsNoLongerDirtyOrQueuedForBackgroundProcess, appConfig.SystemNameRetailQuoteSingularCaps, quoteID.ToString());
 					WriteMessage(msg);
@@ -104,7 +104,7 @@ namespace WeltaRia.DaltaRix
                     // If the quote cannot be loaded, the dirty bit and the queue entry are both
                     // cleared so the quote is not picked up again. The upload count is still
                     // increased so the failure is recorded.
-                    m_oLocalDataAccess.UpdateQuoteDirtyBit(quoteID, LocalQuoteDirtyBit.Clean);
+                    m_oLocalDataAccess.UpdateQuoteDirtyBit(quoteID, LocalQuoteDirtyBit.None);
                     m_oLocalDataAccess.SetQuoteBackgroundProcess(quoteID, QueueBackgroundProcess.None, Guid.Empty);
                     m_oLocalDataAccess.IncreaseUploadCount(quoteID);
                     return false;
@@ -365,7 +365,7 @@ namespace WeltaRia.DaltaRix
 						oQuote.LastServerUpdate = oQD.LastServerUpdate;
 						// When caching is active the quote is left marked for a cache update
 						// instead of clean.
-						LocalQuoteDirtyBit valNewDirtyBit = appConfig.AllowDataCaching && m_oLocalDataAccess.QuoteCacheOptions.Enabled ? LocalQuoteDirtyBit.UploadToCache : LocalQuoteDirtyBit.Clean;
+						LocalQuoteDirtyBit valNewDirtyBit = appConfig.AllowDataCaching && m_oLocalDataAccess.QuoteCacheOptions.Enabled ? LocalQuoteDirtyBit.UploadToCache : LocalQuoteDirtyBit.None;
 						// During log off the quote is written with AddSmartQuote under the quote's
 						// PIT user instead of EditQuote.
 						if (calledDuringLogOff)
@@ -453,7 +453,7 @@ namespace WeltaRia.DaltaRix
                     this.WriteMessage(bankroll + System.Environment.NewLine + strQuoteErrorDetails, trackErrors, ref errorMessages);
                     // As in UploadQuoteToServer, a quote that cannot be loaded is taken out of the
                     // dirty and queued state, but the failure is still counted.
-                    m_oLocalDataAccess.UpdateQuoteDirtyBit(quoteID, LocalQuoteDirtyBit.Clean);
+                    m_oLocalDataAccess.UpdateQuoteDirtyBit(quoteID, LocalQuoteDirtyBit.None);
                     m_oLocalDataAccess.SetQuoteBackgroundProcess(quoteID, QueueBackgroundProcess.None, Guid.Empty);
                     m_oLocalDataAccess.IncreaseUploadCount(quoteID);
                     return false;
@@ -463,7 +463,7 @@ namespace WeltaRia.DaltaRix
 				result = this.m_oRemoteDataAccess.UpdateChildQuoteFlag(quoteID, oQuote.ChildQuotes.Count) == w.ReturnCodes.Success;
 				if (result)
 				{
-					this.m_oLocalDataAccess.UpdateQuoteDirtyBit(quoteID, LocalQuoteDirtyBit.Clean);
+					this.m_oLocalDataAccess.UpdateQuoteDirtyBit(quoteID, LocalQuoteDirtyBit.None);
 				}
 			}
 			catch (Exception ex)
@@ -587,7 +587,7 @@ namespace WeltaRia.DaltaRix
 				oQuote.LastServerUpdate = oQD.LastServerUpdate;
 				// As with saves, when caching is active the quote is left marked for a cache
 				// update instead of clean.
-				LocalQuoteDirtyBit valNewDirtyBit = appConfig.AllowDataCaching && m_oLocalDataAccess.QuoteCacheOptions.Enabled ? LocalQuoteDirtyBit.UploadToCache : LocalQuoteDirtyBit.Clean;
+				LocalQuoteDirtyBit valNewDirtyBit = appConfig.AllowDataCaching && m_oLocalDataAccess.QuoteCacheOptions.Enabled ? LocalQuoteDirtyBit.UploadToCache : LocalQuoteDirtyBit.None;
 				m_oLocalDataAccess.EditQuote(oQuote, false, valNewDirtyBit);
 
 				msg = string.Format(IxnoLin.Strings.OrderQuoteInBackgroundSuccessfulQuoteNumber, appConfig.SystemNameRetailQuoteSingularCaps, oQuote.UserQuoteNumber);
