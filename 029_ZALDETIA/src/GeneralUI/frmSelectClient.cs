@@ -65,8 +65,8 @@ namespace ZALDETIA.GeneralUI
 			this.grpRestrictByParentClient.Text = string.Format(Strings.RestrictByParent + " {0}", AppConfig.SystemNameClientSingular.ToLower());
 			this.grpClients.Text = AppConfig.SystemNameClientPlural;
 			this.lblParentClient.Text = string.Format(Strings.LableParentClient + " {0}", AppConfig.SystemNameClientSingular.ToLower());
-			this.lblClientName.Text = string.Format("{0} " + Strings.LableClientName, AppConfig.SystemNameClientSingular);
-			this.clmClientName.Text = string.Format("{0} " + Strings.ColumnClientName, AppConfig.SystemNameClientSingular);
+			this.lblClientName.Text = string.Format(Strings.LableClientName, AppConfig.SystemNameClientSingular);
+			this.clmClientName.Text = string.Format(Strings.ColumnClientName, AppConfig.SystemNameClientSingular);
 			this.lvClients.MultiSelect = AllowMultiselect;
 			this.m_bOnlyAllowParentClients = OnlyAllowParentClients;
 			this.m_bAllowMultiselect = AllowMultiselect;
