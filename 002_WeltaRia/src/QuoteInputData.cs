@@ -216,7 +216,7 @@ namespace WeltaRia
                 xmlWriter.WriteEndElement();
             }
 
-            if (m_eLineEditRequest != LineEditRequestType.NoRequest)
+            if (m_eLineEditRequest != LineEditRequestType.None)
             {
                 xmlWriter.WriteStartElement("LineEditRequest");
                 xmlWriter.WriteString(Convert.ToInt32(LineEditRequest).ToString());

@@ -758,7 +758,7 @@ namespace WeltaRia
             {
                 // Each master line that uses a test PK produces one text line, for example "Line 3
                 // was created with test PK Version 12".
-                if (GetPKType(lim.ProductKnowledgeVer, lim.ConfiguratorID) == PKTypes.Test)
+                if (GetPKType(lim.ProductKnowledgeVer, lim.ConfiguratorID) == PKTypes.InternalTesting)
                 {
                     message.Append("Line " + lim.NumberForDisplay.ToString() + " was created with test PK Version " + lim.ProductKnowledgeVer.ToString());
                     message.Append(Environment.NewLine);
@@ -776,7 +776,7 @@ namespace WeltaRia
             bool blnTestLinesExist = true;
             foreach (clsLineItemMaster lim in quote.LineItemMasters)
             {
-                if (GetPKType(lim.ProductKnowledgeVer, lim.ConfiguratorID) == PKTypes.Test)
+                if (GetPKType(lim.ProductKnowledgeVer, lim.ConfiguratorID) == PKTypes.InternalTesting)
                 {
                     blnTestLinesExist = false;
                     break;

@@ -590,7 +590,7 @@ namespace WeltaRia
             {
                 AddMessage("This system cannot be ran as a vendor - please contact your system admin");
             }
-            else if (m_eLoginState != LoginState.LoggedIn)
+            else if (m_eLoginState != LoginState.LoginPass)
             {
                 AddMessage("Authentication failed with a status of: " + m_eLoginState.ToString() + " - please contact your system admin");
             }

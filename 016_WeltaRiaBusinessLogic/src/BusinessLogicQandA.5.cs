@@ -257,7 +257,7 @@ namespace WeltaRia.BusinessLogic
                                     // combos therefore still collapse the key to null.
                                     IsDifferent = (oCurrentQuestion.CurrentAnswer == null || oQuestion.CurrentAnswer == null || !(oCurrentQuestion.CurrentAnswer.BackendName.Equals(oQuestion.CurrentAnswer.BackendName)));
                                     break;
-                                case QuestionTypes.Numeric:
+                                case QuestionTypes.FreeNumeric:
                                     // The float values are compared exactly with Equals, so 1.0
                                     // and 1.0000001 count as different and the key becomes null.
                                     IsDifferent = (!oCurrentQuestion.CurrentFloatValue.Equals(oQuestion.CurrentFloatValue));
@@ -458,7 +458,7 @@ namespace WeltaRia.BusinessLogic
                                                 }
                                             }
                                             break;
-                                        case QuestionTypes.Numeric:
+                                        case QuestionTypes.FreeNumeric:
                                             AnswerName = oQuestion.CurrentFloatValue.ToString();
                                             AnswerValue = AnswerName;
                                             SaveEntry = true;
@@ -827,7 +827,7 @@ namespace WeltaRia.BusinessLogic
             string answerText = null;
             switch (layoutQuestion.QuestionType)
             {
-                case QuestionTypes.Numeric:
+                case QuestionTypes.FreeNumeric:
                     answerText = layoutQuestion.CurrentFloatValue.ToString();
                     break;
                 case QuestionTypes.Alphanumeric:

@@ -631,7 +631,7 @@ namespace WeltaRia.BusinessLogic
                                     ans.InfoLinkToolTipMessage, config);
 
                                 //  Displayed value is only converted for numeric answers. 
-                                if (QuesType == QuestionTypes.Numeric)
+                                if (QuesType == QuestionTypes.FreeNumeric)
                                 {
 
                                     tempans.AnswerText = ZALDETIA.CommonLibrary.GeneralMath.DoFrontEndConversion(

@@ -121,7 +121,7 @@ namespace WeltaRia.BusinessLogic {
                                                                         Dimension.CurrentAnswer.DisplayName);
                     }
                     break;
-                case QuestionTypes.Numeric:
+                case QuestionTypes.FreeNumeric:
                     // A value of -1 or NaN means no value has been entered, so the answer is shown
                     // blank instead of being converted.
                     if (Dimension.Value == -1 || float.IsNaN(Dimension.Value)) {
@@ -146,7 +146,7 @@ namespace WeltaRia.BusinessLogic {
             // Only the window set's own dimensions are locked by tip-to-tip type. ALLCalc, ROCalc,
             // SDForm and SROForm lock every such dimension. NexCalc locks only numeric ones. A
             // dimension that is itself Locked is always read only.
-            bool ReadOnly = QuestionClass == QuestionClass.WindowSetDimension && (WindowSet.TipToTipType == TipToTipTypes.ALLCalc || WindowSet.TipToTipType == TipToTipTypes.ROCalc || ((Dimension.QuestionType == QuestionTypes.Numeric) && WindowSet.TipToTipType == TipToTipTypes.NexCalc) || (WindowSet.TipToTipType == TipToTipTypes.SDForm || WindowSet.TipToTipType == TipToTipTypes.SROForm)) || Dimension.Locked;
+            bool ReadOnly = QuestionClass == QuestionClass.WindowSetDimension && (WindowSet.TipToTipType == TipToTipTypes.ALLCalc || WindowSet.TipToTipType == TipToTipTypes.ROCalc || ((Dimension.QuestionType == QuestionTypes.FreeNumeric) && WindowSet.TipToTipType == TipToTipTypes.NexCalc) || (WindowSet.TipToTipType == TipToTipTypes.SDForm || WindowSet.TipToTipType == TipToTipTypes.SROForm)) || Dimension.Locked;
 
             // if this is more than one window set and we dont allow resizing of stacked units
             // and the dimension fills in the ot's Euro open herraje
@@ -223,7 +223,7 @@ namespace WeltaRia.BusinessLogic {
             // Only visible numeric dimensions are copied. The original and runtime lists are built
             // in the same order, so they stay index-aligned for GetTipToTipFromFrame.
             foreach (Dimension dim in oWS.Dimensions) {
-                if (dim.Visible && dim.QuestionType == QuestionTypes.Numeric) { //Also only numeric dimensions need to be processed.
+                if (dim.Visible && dim.QuestionType == QuestionTypes.FreeNumeric) { //Also only numeric dimensions need to be processed.
                     original.Add(dim);
                 }
             }
@@ -235,7 +235,7 @@ namespace WeltaRia.BusinessLogic {
             foreach (Dimension d in original) {
                 Dimension d2 = (Dimension) d.Clone();
                 d2.DimensionID = GetStaticWSPropID(oWS.ID, x, generateDECParams.WindowSetStaticPropIDs);
-                d2.QuestionType = QuestionTypes.Numeric;
+                d2.QuestionType = QuestionTypes.FreeNumeric;
                 // The copies are cleared of answers and forced numeric, because they only carry
                 // the calculated tip-to-tip value.
                 d2.Answers.Clear();

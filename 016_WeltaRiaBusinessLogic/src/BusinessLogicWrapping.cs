@@ -132,7 +132,7 @@ namespace WeltaRia.BusinessLogic
             if (question == null)
                 return false; // No valid question at that location
 
-            if (question.QuestionType == QuestionTypes.estFreeNumeric)
+            if (question.QuestionType == QuestionTypes.FreeNumeric)
             {
                 try
                 {
@@ -157,7 +157,7 @@ namespace WeltaRia.BusinessLogic
                     windowGroup.mullWindowGroups[mullWindowGroup].WrappingDLL.TrackQuestionChange(question, question.CurrentFloatValue, answeredBy);
                 }
             }
-            else if (question.QuestionType == QuestionTypes.estFreeString)
+            else if (question.QuestionType == QuestionTypes.FreeText)
             {
                 // The string is tracked even when it is unchanged. Only the return value and the
                 // timing depend on whether it differs.

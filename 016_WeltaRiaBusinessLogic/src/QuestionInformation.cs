@@ -208,7 +208,7 @@ namespace WeltaRia.BusinessLogic
         /// <summary>A question answered by a typed-in number rather than a list.</summary>
         public bool IsFreeNumeric
         {
-            get { return QuestionType == QuestionTypes.Numeric; }
+            get { return QuestionType == QuestionTypes.FreeNumeric; }
         }
 
         public void GetInfoLinkInformation(out string infoLinkURL, out string infoLinkIconURL)

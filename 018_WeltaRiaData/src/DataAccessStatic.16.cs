@@ -597,9 +597,9 @@ namespace WeltaRia.Data
 							{
 								switch (objLayoutQuestion.QuestionType)
 								{
-									case QuestionTypes.Numeric:
-									case QuestionTypes.WholeNumeric:
-										// Numeric and whole-number dimensions take the float
+									case QuestionTypes.FreeNumeric:
+									case QuestionTypes.MultiChoiceNumeric:
+										// Numeric and numeric-list dimensions take the float
 										// value; choice dimensions take the answer object. Any
 										// other type still gets AnsweredBy set, but no change is
 										// tracked and no count is added.
@@ -607,7 +607,7 @@ namespace WeltaRia.Data
 										WindowPrefsUsed++;
 										break;
 
-									case QuestionTypes.MultipleChoice:
+									case QuestionTypes.MultiChoiceText:
 									case QuestionTypes.OptionBox:
 										windowGroup.TrackDimensionChange(objLayoutQuestion, PreferredAnswer, AnsweredBy.DefaultConfiguratorPreference);
 										WindowPrefsUsed++;
@@ -641,13 +641,13 @@ namespace WeltaRia.Data
 								{
 									switch (objLayoutQuestion.QuestionType)
 									{
-										case QuestionTypes.Numeric:
-										case QuestionTypes.WholeNumeric:
+										case QuestionTypes.FreeNumeric:
+										case QuestionTypes.MultiChoiceNumeric:
 											objWindowSet.TrackDimensionChange(objLayoutQuestion, SetPreferredFloatValue, AnsweredBy.DefaultConfiguratorPreference);
 											WindowPrefsUsed++;
 											break;
 
-										case QuestionTypes.MultipleChoice:
+										case QuestionTypes.MultiChoiceText:
 										case QuestionTypes.OptionBox:
 											objWindowSet.TrackDimensionChange(objLayoutQuestion, SetPreferredAnswer, AnsweredBy.DefaultConfiguratorPreference);
 											WindowPrefsUsed++;
@@ -738,17 +738,17 @@ namespace WeltaRia.Data
 										}
 										switch (objQuestion.QuestionType)
 										{
-											case QuestionTypes.Numeric:
+											case QuestionTypes.FreeNumeric:
 												window.TrackQuestionChange(objQuestion, PreferredFloatValue, AnsweredBy.DefaultConfiguratorPreference);
 												WindowPrefsUsed++;
 												break;
-											case QuestionTypes.WholeNumeric:
-												// Whole-number questions are given the string value,
-												// while Numeric questions are given the float value.
+											case QuestionTypes.MultiChoiceNumeric:
+												// Numeric-list questions are given the string value,
+												// while FreeNumeric questions are given the float value.
 												window.TrackQuestionChange(objQuestion, PreferredStringValue, AnsweredBy.DefaultConfiguratorPreference);
 												WindowPrefsUsed++;
 												break;
-											case QuestionTypes.MultipleChoice:
+											case QuestionTypes.MultiChoiceText:
 											case QuestionTypes.OptionBox:
 												window.TrackQuestionChange(objQuestion, PreferredAnswer, AnsweredBy.DefaultConfiguratorPreference);
 												WindowPrefsUsed++;

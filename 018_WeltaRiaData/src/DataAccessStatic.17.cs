@@ -49,12 +49,12 @@ namespace WeltaRia.Data
                             {
                                 switch (dim.QuestionType)
                                 {
-                                    case QuestionTypes.PercentageQuestion:
-                                    case QuestionTypes.ValueQuestion:
+                                    case QuestionTypes.FreeNumeric:
+                                    case QuestionTypes.MultiChoiceNumeric:
                                         windowGroup.TrackDimensionChange(dim, newasfloat, AnsweredBy.OrderUpdate);
                                         WindowPrefsUsed++;
                                         break;
-                                    case QuestionTypes.RepeaterQuestion:
+                                    case QuestionTypes.MultiChoiceText:
                                     case QuestionTypes.BooleanQuestion:
                                         windowGroup.TrackDimensionChange(dim, oa, AnsweredBy.OrderUpdate);
                                         WindowPrefsUsed++;
@@ -90,12 +90,12 @@ namespace WeltaRia.Data
                                 {
                                     switch (dim.QuestionType)
                                     {
-                                        case QuestionTypes.PercentageQuestion:
-                                        case QuestionTypes.ValueQuestion:
+                                        case QuestionTypes.FreeNumeric:
+                                        case QuestionTypes.MultiChoiceNumeric:
                                             wset.TrackDimensionChange(dim, newasfloat2, AnsweredBy.OrderUpdate);
                                             WindowPrefsUsed++;
                                             break;
-                                        case QuestionTypes.RepeaterQuestion:
+                                        case QuestionTypes.MultiChoiceText:
                                         case QuestionTypes.BooleanQuestion:
                                             wset.TrackDimensionChange(dim, oa2, AnsweredBy.OrderUpdate);
                                             WindowPrefsUsed++;
@@ -273,18 +273,18 @@ namespace WeltaRia.Data
                                     break;
                                 switch (q.QuestionType)
                                 {
-                                    case QuestionTypes.PercentageQuestion:
+                                    case QuestionTypes.FreeNumeric:
                                         oMWG.WrappingDLL.TrackQuestionChange(q, newasfloat, AnsweredBy.OrderUpdate);
                                         WrapPrefsUsed++;
                                         break;
-                                    // Value questions on wrapping are set from the string form of
+                                    // Numeric-list questions on wrapping are set from the string form of
                                     // the answer, while the window dimension code uses the float
                                     // form.
-                                    case QuestionTypes.ValueQuestion:
+                                    case QuestionTypes.MultiChoiceNumeric:
                                         oMWG.WrappingDLL.TrackQuestionChange(q, newasstring, AnsweredBy.OrderUpdate);
                                         WrapPrefsUsed++;
                                         break;
-                                    case QuestionTypes.RepeaterQuestion:
+                                    case QuestionTypes.MultiChoiceText:
                                     case QuestionTypes.BooleanQuestion:
                                         oMWG.WrappingDLL.TrackQuestionChange(q, oa, AnsweredBy.OrderUpdate);
                                         WrapPrefsUsed++;
@@ -646,18 +646,18 @@ namespace WeltaRia.Data
             var results = NFRCCache.GetData(keyset);
             if (results != null)
             {
-                // On a cache hit the Ambiguous flag is rebuilt from the cached status. HasData,
-                // MissingData and Unresolved all report false.
-                if (results.Item1 == NFRCCacheResults.Ambiguous)
+                // On a cache hit the Ambiguous flag is rebuilt from the cached status. Success,
+                // Fail_NoResult and Fail_OtherErrors all report false.
+                if (results.Item1 == NFRCCacheResults.Fail_Ambiguous)
                 {
                     Ambiguous = true;
                 }
                 else
                 {
-                    /*NFRCCacheResults.HasData, NFRCCacheResults.MissingData*/
+                    /*NFRCCacheResults.Success, NFRCCacheResults.Fail_NoResult*/
                     Ambiguous = false;
                 }
-                // A cached MissingData entry can return null or an empty list, so callers must
+                // A cached Fail_NoResult entry can return null or an empty list, so callers must
                 // handle both.
                 return results.Item2; // has the values, which might be null in the case of missing data.  Short circuit if cached at this point.
             }
@@ -668,28 +668,28 @@ namespace WeltaRia.Data
 
             if (FinalResult == null || FinalResult.Count == 0)
             {
-                // Both null and empty results are cached as MissingData, so the same unmatched
+                // Both null and empty results are cached as Fail_NoResult, so the same unmatched
                 // answer set does not hit the database again. A later cache hit returns that null
                 // or empty list.
-                NFRCCache.AddData(new Tuple<NFRCCacheResults, List<NFRCAnswerValues>>(NFRCCacheResults.MissingData, FinalResult), keyset);
+                NFRCCache.AddData(new Tuple<NFRCCacheResults, List<NFRCAnswerValues>>(NFRCCacheResults.Fail_NoResult, FinalResult), keyset);
             }
             else
             {
-                // Caching rule: an ambiguous result is stored as Ambiguous. An unambiguous result
-                // is stored as HasData when exactly one row came back, or when no ambiguity limit
-                // was requested. Anything else is stored as Unresolved. Example: Ambiguous false,
-                // three rows and a limit of 5 gives Unresolved.
+                // Caching rule: an ambiguous result is stored as Fail_Ambiguous. An unambiguous result
+                // is stored as Success when exactly one row came back, or when no ambiguity limit
+                // was requested. Anything else is stored as Fail_OtherErrors. Example: Ambiguous false,
+                // three rows and a limit of 5 gives Fail_OtherErrors.
                 if (FinalResult != null && Ambiguous == true && (FinalResult.Count >= 1 || ReturnAmbiguousEntriesLimit > 0))
                 {
-                    NFRCCache.AddData(new Tuple<NFRCCacheResults, List<NFRCAnswerValues>>(NFRCCacheResults.Ambiguous, FinalResult), keyset);
+                    NFRCCache.AddData(new Tuple<NFRCCacheResults, List<NFRCAnswerValues>>(NFRCCacheResults.Fail_Ambiguous, FinalResult), keyset);
                 }
                 else if (FinalResult != null && Ambiguous == false && (FinalResult.Count == 1 || ReturnAmbiguousEntriesLimit <= 0))
                 {
-                    NFRCCache.AddData(new Tuple<NFRCCacheResults, List<NFRCAnswerValues>>(NFRCCacheResults.HasData, FinalResult), keyset);
+                    NFRCCache.AddData(new Tuple<NFRCCacheResults, List<NFRCAnswerValues>>(NFRCCacheResults.Success, FinalResult), keyset);
                 }
                 else
                 {
-                    NFRCCache.AddData(new Tuple<NFRCCacheResults, List<NFRCAnswerValues>>(NFRCCacheResults.Unresolved, FinalResult), keyset);
+                    NFRCCache.AddData(new Tuple<NFRCCacheResults, List<NFRCAnswerValues>>(NFRCCacheResults.Fail_OtherErrors, FinalResult), keyset);
                 }
             }
 

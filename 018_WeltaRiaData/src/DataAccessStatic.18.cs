@@ -156,8 +156,8 @@ namespace WeltaRia.Data
                         case NFRCFields.ClientSpecificLabelsID:
                         case NFRCFields.CustomerNFRCLabelsID:
                         case NFRCFields.NFRCDefaultLabelsID:
-                        case NFRCFields.CPDManufacturerID:
-                        case NFRCFields.CPDIACodeID:
+                        case NFRCFields.CPDManufacturerIdentifier:
+                        case NFRCFields.CPDIACode:
                         case NFRCFields.CPDProductLineNumber:
                         case NFRCFields.CPDProductNumber:
                         case NFRCFields.CPDProductIndex:

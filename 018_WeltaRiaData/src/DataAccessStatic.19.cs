@@ -512,7 +512,7 @@ namespace WeltaRia.Data
                     // optional codes, then line, number, index, GRPID, the four outputs, optional
                     // extra fields, then optional IDs.
                     sb.Append("NR.CPDProductLineNumber,NR.CPDProductNumber,NR.CPDProductIndex,NR.GRPID,NR.OutputUFactorDec,NR.OutputCR,NR.OutputSHGCDec,NR.OutputVTDec");
-                    if (NFRCRatingsDynamicColumns.TypeToNameMapping.ContainsKey(NFRCFields.OutputExtraFields))
+                    if (NFRCRatingsDynamicColumns.TypeToNameMapping.ContainsKey(NFRCFields.ExtraFields))
                         sb.Append(",NR.OutputExtraFields");
                     // ID columns come last because they are read only after the outputs, when a
                     // row is kept.
@@ -623,7 +623,7 @@ namespace WeltaRia.Data
                                 string newEF = string.Empty;
                                 // The extra-fields column is read only when the table has one, to
                                 // keep reader indexes aligned with the SELECT.
-                                if (NFRCRatingsDynamicColumns.TypeToNameMapping.ContainsKey(NFRCFields.OutputExtraFields))
+                                if (NFRCRatingsDynamicColumns.TypeToNameMapping.ContainsKey(NFRCFields.ExtraFields))
                                 {
                                     oVal = reader[indx++];
                                     if (oVal != DBNull.Value)

@@ -158,7 +158,7 @@ namespace WeltaRia.Data
 				// EvictLeastRecentlyUsedGrilleApps keeps it.
 				currentCache.GrilleAppCacheClass[GAI].MRUNumber = PKDataCache.CurrentGrilleAppMRUNumber;
 
-				LogPKCacheHitOrMiss(PKDLLTypes.PKDLLType_GrilleApp, GAI.ToString(), true, ga, DataAccess.ParadigmPlusAppConfig, DataAccess.CreatingPKCache, DataAccess.CurrentBrandID, PKDataCache.PKCacheUsedExclusions, currentCache.GrilleAppCacheClass[GAI].MRUNumber);
+				LogPKCacheHitOrMiss(PKDLLTypes.GrilleApp, GAI.ToString(), true, ga, DataAccess.ParadigmPlusAppConfig, DataAccess.CreatingPKCache, DataAccess.CurrentBrandID, PKDataCache.PKCacheUsedExclusions, currentCache.GrilleAppCacheClass[GAI].MRUNumber);
 			}
 			else
 			{
@@ -190,7 +190,7 @@ namespace WeltaRia.Data
 
 							if (currentCache is not null)
 							{
-								LogPKCacheHitOrMiss(PKDLLTypes.PKDLLType_GrilleApp, GAI.ToString(), false, ga, DataAccess.ParadigmPlusAppConfig, DataAccess.CreatingPKCache, DataAccess.CurrentBrandID, PKDataCache.PKCacheUsedExclusions);
+								LogPKCacheHitOrMiss(PKDLLTypes.GrilleApp, GAI.ToString(), false, ga, DataAccess.ParadigmPlusAppConfig, DataAccess.CreatingPKCache, DataAccess.CurrentBrandID, PKDataCache.PKCacheUsedExclusions);
 							}
 						}
 					}
@@ -291,7 +291,7 @@ namespace WeltaRia.Data
 					// Only loads from the database are added to the cache. Hits are not counted as
 					// misses. The per-type exclusion list can turn caching off for grille apps
 					// alone.
-					if (!DataAccess.CreatingPKCache && currentCache is not null && DataAccess.ParadigmPlusAppConfig is not null && !PKDataCache.PKCacheUsedExclusions.Contains(PKDLLTypes.PKDLLType_GrilleApp))
+					if (!DataAccess.CreatingPKCache && currentCache is not null && DataAccess.ParadigmPlusAppConfig is not null && !PKDataCache.PKCacheUsedExclusions.Contains(PKDLLTypes.GrilleApp))
 					{
 						// The injected methods should allow loading up to the maximum.
 						if (PKDataCache.GrilleAppLimit > 0)
@@ -301,7 +301,7 @@ namespace WeltaRia.Data
 							// the one kept in the cache.
 							currentCache.GrilleAppCacheClass.Add(GAI, new GrilleAppCacheInfo((AGrilleApp)ga.Clone(), System.Reflection.Assembly.GetAssembly(ga.GetType()), currentMRUNumber, GAI, DataAccess.CurrentBrandID));
 
-							LogPKCacheClassAdd(PKDLLTypes.PKDLLType_GrilleApp, GAI.ToString(), ga, DataAccess.ParadigmPlusAppConfig, DataAccess.CurrentBrandID, currentMRUNumber);
+							LogPKCacheClassAdd(PKDLLTypes.GrilleApp, GAI.ToString(), ga, DataAccess.ParadigmPlusAppConfig, DataAccess.CurrentBrandID, currentMRUNumber);
 
 							PKDataCache.AllCachedGrilleApps.Add(currentCache.GrilleAppCacheClass[GAI]);
 							// The new entry is registered in the cross-brand list before eviction,
@@ -349,7 +349,7 @@ namespace WeltaRia.Data
 				++PKDataCache.GrillePatternHits;
 				currentCache.GrillePatternCacheClass[GPI].MRUNumber = PKDataCache.CurrentGrillePatternMRUNumber;
 
-				LogPKCacheHitOrMiss(PKDLLTypes.PKDLLType_GrillePattern, GPI.ToString(), true, gp, DataAccess.ParadigmPlusAppConfig, DataAccess.CreatingPKCache, DataAccess.CurrentBrandID, PKDataCache.PKCacheUsedExclusions, currentCache.GrillePatternCacheClass[GPI].MRUNumber);
+				LogPKCacheHitOrMiss(PKDLLTypes.GrillePattern, GPI.ToString(), true, gp, DataAccess.ParadigmPlusAppConfig, DataAccess.CreatingPKCache, DataAccess.CurrentBrandID, PKDataCache.PKCacheUsedExclusions, currentCache.GrillePatternCacheClass[GPI].MRUNumber);
 			}
 			else
 			{
@@ -384,7 +384,7 @@ namespace WeltaRia.Data
 
 							if (currentCache is not null)
 							{
-								LogPKCacheHitOrMiss(PKDLLTypes.PKDLLType_GrillePattern, GPI.ToString(), false, gp, DataAccess.ParadigmPlusAppConfig, DataAccess.CreatingPKCache, DataAccess.CurrentBrandID, PKDataCache.PKCacheUsedExclusions);
+								LogPKCacheHitOrMiss(PKDLLTypes.GrillePattern, GPI.ToString(), false, gp, DataAccess.ParadigmPlusAppConfig, DataAccess.CreatingPKCache, DataAccess.CurrentBrandID, PKDataCache.PKCacheUsedExclusions);
 							}
 						}
 					}
@@ -470,7 +470,7 @@ namespace WeltaRia.Data
 						throw new Exception("ERROR - no DB method? " + DataAccess.PKDataMethod.ToString());
 					}
 
-					if (!DataAccess.CreatingPKCache && currentCache is not null && DataAccess.ParadigmPlusAppConfig is not null && !PKDataCache.PKCacheUsedExclusions.Contains(PKDLLTypes.PKDLLType_GrillePattern))
+					if (!DataAccess.CreatingPKCache && currentCache is not null && DataAccess.ParadigmPlusAppConfig is not null && !PKDataCache.PKCacheUsedExclusions.Contains(PKDLLTypes.GrillePattern))
 					{
 						// The injected methods should allow loading up to the maximum.
 						if (PKDataCache.GrillePatternLimit > 0)
@@ -478,7 +478,7 @@ namespace WeltaRia.Data
 							var currentMRUNumber = PKDataCache.CurrentGrillePatternMRUNumber;
 							currentCache.GrillePatternCacheClass.Add(GPI, new GrillePatternCacheInfo((AGrillePattern)gp.Clone(), System.Reflection.Assembly.GetAssembly(gp.GetType()), currentMRUNumber, GPI, DataAccess.CurrentBrandID));
 
-							LogPKCacheClassAdd(PKDLLTypes.PKDLLType_GrillePattern, GPI.ToString(), gp, DataAccess.ParadigmPlusAppConfig, DataAccess.CurrentBrandID, currentMRUNumber);
+							LogPKCacheClassAdd(PKDLLTypes.GrillePattern, GPI.ToString(), gp, DataAccess.ParadigmPlusAppConfig, DataAccess.CurrentBrandID, currentMRUNumber);
 
 							// The entry is added to the global list before eviction, so
 							// GrillePatternLimit is enforced including the new entry.

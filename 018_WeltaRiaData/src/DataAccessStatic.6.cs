@@ -115,14 +115,14 @@ namespace WeltaRia.Data
                             // Cache hit.  Record a hit and update the MRU.
                             oPKDataCache.GrilleAppHits += 1;
                             ((CachedObjectMRU)oPKCachedData.GrilleAppCacheClass[nGAI]).MRUNumber = oPKDataCache.CurrentGrilleAppMRUNumber;
-                            LogPKCacheHitOrMiss(PKDLLTypes.Grille, nGAI.ToString(), true, tempGrilleApp, DataAccess.ParadigmPlusAppConfig, DataAccess.CreatingPKCache, DataAccess.CurrentBrandID, oPKDataCache.PKCacheUsedExclusions, ((CachedObjectMRU)oPKCachedData.GrilleAppCacheClass[nGAI]).MRUNumber);
+                            LogPKCacheHitOrMiss(PKDLLTypes.GrilleApp, nGAI.ToString(), true, tempGrilleApp, DataAccess.ParadigmPlusAppConfig, DataAccess.CreatingPKCache, DataAccess.CurrentBrandID, oPKDataCache.PKCacheUsedExclusions, ((CachedObjectMRU)oPKCachedData.GrilleAppCacheClass[nGAI]).MRUNumber);
                         }
                         else
                         {
                             tempGrilleApp = CreateGrilleAppFromDataReader(nGAI, withBlock, bNoPkDLLsFound, DataAccess, true);
                             if (oPKCachedData != null)
                             {
-                                LogPKCacheHitOrMiss(PKDLLTypes.Grille, Convert.ToString(nGAI), false, tempGrilleApp, DataAccess.ParadigmPlusAppConfig, DataAccess.CreatingPKCache, DataAccess.CurrentBrandID, oPKDataCache.PKCacheUsedExclusions);
+                                LogPKCacheHitOrMiss(PKDLLTypes.GrilleApp, Convert.ToString(nGAI), false, tempGrilleApp, DataAccess.ParadigmPlusAppConfig, DataAccess.CreatingPKCache, DataAccess.CurrentBrandID, oPKDataCache.PKCacheUsedExclusions);
                             }
                         }
                         FillGrilleAppProperties(tempGrilleApp, DataAccess);
@@ -238,7 +238,7 @@ namespace WeltaRia.Data
                     }
 
                     // Cache miss.  Add the grille app to the cache and record a miss.
-                    if (!DataAccess.CreatingPKCache && oPKCachedData != null && DataAccess.ParadigmPlusAppConfig != null && !oPKDataCache.PKCacheUsedExclusions.Contains(PKDLLTypes.Grille) && !oPKCachedData.GrilleAppCacheClass.ContainsKey(tempGrilleApp.GAI))
+                    if (!DataAccess.CreatingPKCache && oPKCachedData != null && DataAccess.ParadigmPlusAppConfig != null && !oPKDataCache.PKCacheUsedExclusions.Contains(PKDLLTypes.GrilleApp) && !oPKCachedData.GrilleAppCacheClass.ContainsKey(tempGrilleApp.GAI))
                     {
                         if (oPKDataCache.GrilleAppLimit > 0)
                         {
@@ -246,7 +246,7 @@ namespace WeltaRia.Data
                             // A clone is stored, not the returned object, so later edits by the
                             // caller do not leak into the cache.
                             oPKCachedData.GrilleAppCacheClass.Add(tempGrilleApp.GAI, new GrilleAppCacheInfo((AGrilleApp)tempGrilleApp.Clone(), Assembly.GetAssembly(tempGrilleApp.GetType()), nMRUNumber, tempGrilleApp.GAI, DataAccess.CurrentBrandID));
-                            LogPKCacheClassAdd(PKDLLTypes.Grille, tempGrilleApp.GAI.ToString(), tempGrilleApp, DataAccess.ParadigmPlusAppConfig, DataAccess.CurrentBrandID, nMRUNumber);
+                            LogPKCacheClassAdd(PKDLLTypes.GrilleApp, tempGrilleApp.GAI.ToString(), tempGrilleApp, DataAccess.ParadigmPlusAppConfig, DataAccess.CurrentBrandID, nMRUNumber);
                             // AllCachedGrilleApps is the list the LRU eviction works over. Every
                             // entry added to the class cache must also be added here, or it will
                             // never be evicted.

@@ -155,7 +155,7 @@ namespace WeltaRia.Data
       if (!dataAccess.CreatingPKCache && pkDataCacheTyped != null && pkDataCacheTyped.PKLibraryCacheClass.ContainsKeyPair(ID, className))
       {
         avsapkLibrary = pkDataCacheTyped.PKLibraryCacheClass[ID][className].PKLibrary;
-        DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.PKLIBRARY, ID.ToString() + "/" + className, true, (object) avsapkLibrary, ((IAppDataAccess) dataAccess).ParadigmPlusAppConfig, dataAccess.CreatingPKCache, dataAccess.CurrentBrandID, dataAccess.PKDataCacheTyped.PKCacheUsedExclusions);
+        DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.PKLibrary, ID.ToString() + "/" + className, true, (object) avsapkLibrary, ((IAppDataAccess) dataAccess).ParadigmPlusAppConfig, dataAccess.CreatingPKCache, dataAccess.CurrentBrandID, dataAccess.PKDataCacheTyped.PKCacheUsedExclusions);
         DataAccessStatic.FillPKLibraryProperties(avsapkLibrary, dataAccess);
       }
       else
@@ -166,13 +166,13 @@ namespace WeltaRia.Data
         // is returned but not stored.
         if (pkDataCacheTyped != null && !pkDataCacheTyped.PKLibraryCacheClass.ContainsKeyPair(ID, className))
         {
-          DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.PKLIBRARY, ID.ToString() + "/" + className, false, (object) avsapkLibrary, ((IAppDataAccess) dataAccess).ParadigmPlusAppConfig, dataAccess.CreatingPKCache, dataAccess.CurrentBrandID, dataAccess.PKDataCacheTyped.PKCacheUsedExclusions);
+          DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.PKLibrary, ID.ToString() + "/" + className, false, (object) avsapkLibrary, ((IAppDataAccess) dataAccess).ParadigmPlusAppConfig, dataAccess.CreatingPKCache, dataAccess.CurrentBrandID, dataAccess.PKDataCacheTyped.PKCacheUsedExclusions);
           // The cache is keyed by ID and then by class name, so the inner list for a new ID is
           // made before the class entry is added.
           if (!pkDataCacheTyped.PKLibraryCacheClass.ContainsKey(ID))
             pkDataCacheTyped.PKLibraryCacheClass.Add(ID, new PKLibraryCacheInfoList((Assembly) null));
           pkDataCacheTyped.PKLibraryCacheClass[ID].Add(className, new PKLibraryCacheInfo(avsapkLibrary, (Assembly) null, -1, ID, className, dataAccess.CurrentBrandID));
-          DataAccessStatic.LogPKCacheClassAdd(PKDLLTypes.PKLIBRARY, ID.ToString() + "/" + className, avsapkLibrary, ((IAppDataAccess) dataAccess).ParadigmPlusAppConfig, dataAccess.CurrentBrandID, -1);
+          DataAccessStatic.LogPKCacheClassAdd(PKDLLTypes.PKLibrary, ID.ToString() + "/" + className, avsapkLibrary, ((IAppDataAccess) dataAccess).ParadigmPlusAppConfig, dataAccess.CurrentBrandID, -1);
           dataAccess.PKDataCacheTyped.AllCachedPKLibraries.Add(pkDataCacheTyped.PKLibraryCacheClass[ID][className]);
           // Every newly cached library is also put on the shared list, then the least recently
           // used ones are evicted. The entry just added could be among those evicted.

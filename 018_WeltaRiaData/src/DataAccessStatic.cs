@@ -329,7 +329,7 @@ namespace WeltaRia.Data
                     {
                         raptorDBInfo = pkDLLList.Find(oDLLInfo =>
                                     oDLLInfo.BrandID == currentBrandID &&
-                                    oDLLInfo.PKDLLType == PKDLLTypes.RaptorDB);
+                                    oDLLInfo.PKDLLType == PKDLLTypes.AttributeDB);
                     }
                     // The "looked up" flag is set before the directory check. A missing store is
                     // therefore not searched for again on later calls.

@@ -46,7 +46,7 @@ namespace WeltaRia.Data
             oParametricCache = new ZALDETIACache();
             NFRC_Cache = new ZALDETIACacheGeneric<NFRCQuestionSet, Tuple<NFRCCacheResults, List<NFRCAnswerValues>>>(20);
 
-            UserType = ManufacturerMeasurementTypes.Domestic;
+            UserType = ManufacturerMeasurementTypes.Imperial;
             m_TemplatedWindowCache = new ZALDETIACacheGeneric<string, AWindow>();
             m_LimValCache = new ZALDETIACacheGeneric<string, LimitationValueList>();
             m_CallSizeCache = new ZALDETIACacheGeneric<string, CallWidthToCallHeightList>();

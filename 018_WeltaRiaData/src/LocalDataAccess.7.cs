@@ -39,7 +39,7 @@ namespace WeltaRia.Data
 					oMullWindowGroup.WrappingDLL = (MIREVELWrapping)oCache.WrappingCacheClass[WrapID].Clone(this);
 					bUsingCachedData = true;
 
-					DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.Wrapping, WrapID.ToString(), true, oMullWindowGroup.WrappingDLL, m_oAppConfig, CreatingPKCache, m_iCurrentBrandID, m_oPKDataCache.PKCacheUsedExclusions);
+					DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.Wrap, WrapID.ToString(), true, oMullWindowGroup.WrappingDLL, m_oAppConfig, CreatingPKCache, m_iCurrentBrandID, m_oPKDataCache.PKCacheUsedExclusions);
 				}
 				else
 				{
@@ -47,7 +47,7 @@ namespace WeltaRia.Data
 					// Without a cache there is nothing to log against.
 					oMullWindowGroup.WrappingDLL = (MIREVELWrapping)GetMullWindowGroupClass(WrapID);
 					if (oCache != null)
-						DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.Wrapping, WrapID.ToString(), false, oMullWindowGroup.WrappingDLL, m_oAppConfig, CreatingPKCache, m_iCurrentBrandID, m_oPKDataCache.PKCacheUsedExclusions);
+						DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.Wrap, WrapID.ToString(), false, oMullWindowGroup.WrappingDLL, m_oAppConfig, CreatingPKCache, m_iCurrentBrandID, m_oPKDataCache.PKCacheUsedExclusions);
 				}
 
 				// Group properties are filled before the questions, so question loading below

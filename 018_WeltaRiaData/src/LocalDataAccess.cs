@@ -434,7 +434,7 @@ namespace WeltaRia.Data
 
 			switch (oinfo.PKDLLType)
 			{
-				case PKDLLTypes.AGrilleApp: // GrilleApps
+				case PKDLLTypes.GrilleApp: // GrilleApps
 					try
 					{
 						// A limit of 0 loads every class of this type. Otherwise only IDs already
@@ -457,7 +457,7 @@ namespace WeltaRia.Data
 						DataAccessStatic.WritePKCacheError(oinfo, oEx, m_oAppConfig);
 					}
 					break;
-				case PKDLLTypes.AGrillePattern: // GrilleHash
+				case PKDLLTypes.GrillePattern: // GrilleHash
 					try
 					{
 						if (cache.GrillePatternLimit == 0 || ((GrillePatternCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).GrillePatternCacheClass).ContainsKey(oinfo.ID))
@@ -474,7 +474,7 @@ namespace WeltaRia.Data
 						DataAccessStatic.WritePKCacheError(oinfo, oEx, m_oAppConfig);
 					}
 					break;
-				case PKDLLTypes.AWindow: //Windows
+				case PKDLLTypes.Window: //Windows
 					try
 					{
 						if (cache.WindowLimit == 0 || ((WindowCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).WindowCacheClass).ContainsKey(oinfo.ID))
@@ -498,7 +498,7 @@ namespace WeltaRia.Data
 						DataAccessStatic.WritePKCacheError(oinfo, oEx, m_oAppConfig);
 					}
 					break;
-				case PKDLLTypes.AWindowset: //Windowsets
+				case PKDLLTypes.Windowset: //Windowsets
 					try
 					{
 						// Windowsets and wrappings have no limit check and are always loaded, with
@@ -511,7 +511,7 @@ namespace WeltaRia.Data
 						DataAccessStatic.WritePKCacheError(oinfo, oEx, m_oAppConfig);
 					}
 					break;
-				case PKDLLTypes.AMullWindowGroup: //Wrapping
+				case PKDLLTypes.Wrap: //Wrapping
 					try
 					{
 						cache.BrandCache.AddWrappingClass(oinfo.BrandID, oinfo.ID, ((AMullWindowGroup)this.GetMullWindowGroup(oinfo.ID, -1, -1)).WrappingDLL);
@@ -522,7 +522,7 @@ namespace WeltaRia.Data
 						DataAccessStatic.WritePKCacheError(oinfo, oEx, m_oAppConfig);
 					}
 					break;
-				case PKDLLTypes.AVSAPKLibrary: //PKLibraryClasses
+				case PKDLLTypes.PKLibrary: //PKLibraryClasses
 					try
 					{
 						if (cache.PKLibraryLimit == 0 || ((PKLibraryAssemblyCacheInfoList)((PKCachedData)(cache.BrandCache[oinfo.BrandID])).PKLibraryCacheClass).ContainsKey(oinfo.ID))

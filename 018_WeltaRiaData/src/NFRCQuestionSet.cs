@@ -163,211 +163,211 @@ namespace WeltaRia.Data
 
                 string id = iInfo.ID;
                 string value = iInfo.Value;
-                // A null or empty string counts as absent. For the "ib" fields, this decides
+                // A null or empty string counts as absent. For the fields with an ID, this decides
                 // whether the ID or the plain value is kept.
                 bool hasID = !String.IsNullOrEmpty(id);
                 bool hasValue = !String.IsNullOrEmpty(value);
 
-                // The enum prefix shows how each value is read. "s" and "sb" fields and GRPID are
-                // stored as given. "i" Pane fields are parsed as integers. "d" fields are parsed
-                // as decimals. "ib" fields keep either an ID or a value.
+                // The CPD fields and GRPID are stored as given. Pane fields are parsed as integers.
+                // Thicknesses, widths, emissivities and sizes are parsed as decimals. Fields with
+                // an ID keep either an ID or a value.
                 switch (theKey)
                 {
-                    case NFRCFields.sCPDNumber:
+                    case NFRCFields.CPDNumber:
                         CPDNumber = value;
                         break;
-                    case NFRCFields.sCPDProductLine:
+                    case NFRCFields.CPDProductLine:
                         CPDProductLine = value;
                         break;
-                    // For "ib" fields the ID wins. When both are present, only the ...ID property
+                    // For fields with an ID the ID wins. When both are present, only the ...ID property
                     // is set and the plain property stays null. When neither is present, both stay
                     // null.
-                    case NFRCFields.ibCPDManufacturerIdentifier:
+                    case NFRCFields.CPDManufacturerIdentifier:
                         if (hasID)
                             CPDManufacturerIdentifierID = id;
                         else if (hasValue)
                             CPDManufacturerIdentifier = value;
                         break;
-                    case NFRCFields.ibCPDIACode:
+                    case NFRCFields.CPDIACode:
                         if (hasID)
                             CPDIACodeID = id;
                         else if (hasValue)
                             CPDIACode = value;
                         break;
-                    case NFRCFields.sbCPDProductLineNumber:
+                    case NFRCFields.CPDProductLineNumber:
                         CPDProductLineNumber = value;
                         break;
-                    case NFRCFields.sbCPDProductNumber:
+                    case NFRCFields.CPDProductNumber:
                         CPDProductNumber = value;
                         break;
-                    case NFRCFields.sbCPDProductIndex:
+                    case NFRCFields.CPDProductIndex:
                         CPDProductIndex = value;
                         break;
-                    case NFRCFields.iGRPID:
+                    case NFRCFields.GRPID:
                         GRPID = value;
                         break;
-                    case NFRCFields.sManufacturerProductCode:
+                    case NFRCFields.ManufacturerProductCode:
                         ManufacturerProductCode = value;
                         break;
                     // Convert.ToInt32 turns a null value into 0 but throws FormatException on an
                     // empty or non-numeric string. A blank pane entry therefore stops construction
                     // of the whole record.
-                    case NFRCFields.iPane1:
+                    case NFRCFields.Pane1:
                         Pane1 = Convert.ToInt32(value);
                         break;
-                    case NFRCFields.iPane2:
+                    case NFRCFields.Pane2:
                         Pane2 = Convert.ToInt32(value);
                         break;
-                    case NFRCFields.iPane3:
+                    case NFRCFields.Pane3:
                         Pane3 = Convert.ToInt32(value);
                         break;
-                    case NFRCFields.iPane4:
+                    case NFRCFields.Pane4:
                         Pane4 = Convert.ToInt32(value);
                         break;
-                    case NFRCFields.iPane5:
+                    case NFRCFields.Pane5:
                         Pane5 = Convert.ToInt32(value);
                         break;
-                    case NFRCFields.iPane6:
+                    case NFRCFields.Pane6:
                         Pane6 = Convert.ToInt32(value);
                         break;
-                    case NFRCFields.iPane7:
+                    case NFRCFields.Pane7:
                         Pane7 = Convert.ToInt32(value);
                         break;
-                    case NFRCFields.iPane8:
+                    case NFRCFields.Pane8:
                         Pane8 = Convert.ToInt32(value);
                         break;
                     // Parsing with the invariant culture means "3.175" reads the same on every
                     // machine. A comma decimal such as "3,175" throws here instead of being read
                     // under the local culture. A null value becomes 0m, and an empty string
                     // throws.
-                    case NFRCFields.dPaneThickness1:
+                    case NFRCFields.PaneThickness1:
                         PaneThickness1 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dPaneThickness2:
+                    case NFRCFields.PaneThickness2:
                         PaneThickness2 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dPaneThickness3:
+                    case NFRCFields.PaneThickness3:
                         PaneThickness3 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dPaneThickness4:
+                    case NFRCFields.PaneThickness4:
                         PaneThickness4 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dPaneThickness5:
+                    case NFRCFields.PaneThickness5:
                         PaneThickness5 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dPaneThickness6:
+                    case NFRCFields.PaneThickness6:
                         PaneThickness6 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dPaneThickness7:
+                    case NFRCFields.PaneThickness7:
                         PaneThickness7 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dPaneThickness8:
+                    case NFRCFields.PaneThickness8:
                         PaneThickness8 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dGapWidth1:
+                    case NFRCFields.GapWidth1:
                         GapWidth1 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dGapWidth2:
+                    case NFRCFields.GapWidth2:
                         GapWidth2 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dGapWidth3:
+                    case NFRCFields.GapWidth3:
                         GapWidth3 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dGapWidth4:
+                    case NFRCFields.GapWidth4:
                         GapWidth4 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dGapWidth5:
+                    case NFRCFields.GapWidth5:
                         GapWidth5 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dGapWidth6:
+                    case NFRCFields.GapWidth6:
                         GapWidth6 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dGapWidth7:
+                    case NFRCFields.GapWidth7:
                         GapWidth7 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    // Unlike the other "ib" fields, the ID and the value both land in GapFill1,
+                    // Unlike the other fields with an ID, the ID and the value both land in GapFill1,
                     // with the ID taking priority. So an ID "12" and a value "12" give the same
                     // stored result. The same holds for the other gap fills and the gap fill
                     // percentages below.
-                    case NFRCFields.ibGapFill1:
+                    case NFRCFields.GapFill1:
                         if (hasID)
                             GapFill1 = id;
                         else if (hasValue)
                             GapFill1 = value;
                         break;
-                    case NFRCFields.ibGapFill2:
+                    case NFRCFields.GapFill2:
                         if (hasID)
                             GapFill2 = id;
                         else if (hasValue)
                             GapFill2 = value;
                         break;
-                    case NFRCFields.ibGapFill3:
+                    case NFRCFields.GapFill3:
                         if (hasID)
                             GapFill3 = id;
                         else if (hasValue)
                             GapFill3 = value;
                         break;
-                    case NFRCFields.ibGapFill4:
+                    case NFRCFields.GapFill4:
                         if (hasID)
                             GapFill4 = id;
                         else if (hasValue)
                             GapFill4 = value;
                         break;
-                    case NFRCFields.ibGapFill5:
+                    case NFRCFields.GapFill5:
                         if (hasID)
                             GapFill5 = id;
                         else if (hasValue)
                             GapFill5 = value;
                         break;
-                    case NFRCFields.ibGapFill6:
+                    case NFRCFields.GapFill6:
                         if (hasID)
                             GapFill6 = id;
                         else if (hasValue)
                             GapFill6 = value;
                         break;
-                    case NFRCFields.ibGapFill7:
+                    case NFRCFields.GapFill7:
                         if (hasID)
                             GapFill7 = id;
                         else if (hasValue)
                             GapFill7 = value;
                         break;
-                    case NFRCFields.ibGapFillPct1:
+                    case NFRCFields.GapFillPct1:
                         if (hasID)
                             GapFillPct1 = id;
                         else if (hasValue)
                             GapFillPct1 = value;
                         break;
-                    case NFRCFields.ibGapFillPct2:
+                    case NFRCFields.GapFillPct2:
                         if (hasID)
                             GapFillPct2 = id;
                         else if (hasValue)
                             GapFillPct2 = value;
                         break;
-                    case NFRCFields.ibGapFillPct3:
+                    case NFRCFields.GapFillPct3:
                         if (hasID)
                             GapFillPct3 = id;
                         else if (hasValue)
                             GapFillPct3 = value;
                         break;
-                    case NFRCFields.ibGapFillPct4:
+                    case NFRCFields.GapFillPct4:
                         if (hasID)
                             GapFillPct4 = id;
                         else if (hasValue)
                             GapFillPct4 = value;
                         break;
-                    case NFRCFields.ibGapFillPct5:
+                    case NFRCFields.GapFillPct5:
                         if (hasID)
                             GapFillPct5 = id;
                         else if (hasValue)
                             GapFillPct5 = value;
                         break;
-                    case NFRCFields.ibGapFillPct6:
+                    case NFRCFields.GapFillPct6:
                         if (hasID)
                             GapFillPct6 = id;
                         else if (hasValue)
                             GapFillPct6 = value;
                         break;
-                    case NFRCFields.ibGapFillPct7:
+                    case NFRCFields.GapFillPct7:
                         if (hasID)
                             GapFillPct7 = id;
                         else if (hasValue)
@@ -375,67 +375,67 @@ namespace WeltaRia.Data
                         break;
                     // Emissivity is kept as decimal, so a value such as "0.84" is held exactly. A
                     // double would introduce binary rounding that could change equality results.
-                    case NFRCFields.dEmissivitySurface1:
+                    case NFRCFields.EmissivitySurface1:
                         EmissivitySurface1 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dEmissivitySurface2:
+                    case NFRCFields.EmissivitySurface2:
                         EmissivitySurface2 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dEmissivitySurface3:
+                    case NFRCFields.EmissivitySurface3:
                         EmissivitySurface3 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dEmissivitySurface4:
+                    case NFRCFields.EmissivitySurface4:
                         EmissivitySurface4 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dEmissivitySurface5:
+                    case NFRCFields.EmissivitySurface5:
                         EmissivitySurface5 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dEmissivitySurface6:
+                    case NFRCFields.EmissivitySurface6:
                         EmissivitySurface6 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dEmissivitySurface7:
+                    case NFRCFields.EmissivitySurface7:
                         EmissivitySurface7 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dEmissivitySurface8:
+                    case NFRCFields.EmissivitySurface8:
                         EmissivitySurface8 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dEmissivitySurface9:
+                    case NFRCFields.EmissivitySurface9:
                         EmissivitySurface9 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dEmissivitySurface10:
+                    case NFRCFields.EmissivitySurface10:
                         EmissivitySurface10 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dEmissivitySurface11:
+                    case NFRCFields.EmissivitySurface11:
                         EmissivitySurface11 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dEmissivitySurface12:
+                    case NFRCFields.EmissivitySurface12:
                         EmissivitySurface12 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dEmissivitySurface13:
+                    case NFRCFields.EmissivitySurface13:
                         EmissivitySurface13 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dEmissivitySurface14:
+                    case NFRCFields.EmissivitySurface14:
                         EmissivitySurface14 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dEmissivitySurface15:
+                    case NFRCFields.EmissivitySurface15:
                         EmissivitySurface15 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dEmissivitySurface16:
+                    case NFRCFields.EmissivitySurface16:
                         EmissivitySurface16 = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.ibTintCode:
+                    case NFRCFields.TintCode:
                         if (hasID)
                             TintCodeID = id;
                         else if (hasValue)
                             TintCode = value;
                         break;
-                    case NFRCFields.ibSpacerCode:
+                    case NFRCFields.SpacerCode:
                         if (hasID)
                             SpacerCodeID = id;
                         else if (hasValue)
                             SpacerCode = value;
                         break;
-                    case NFRCFields.ibGridCode:
+                    case NFRCFields.GridCode:
                         if (hasID)
                             GridCodeID = id;
                         else if (hasValue)
@@ -444,124 +444,124 @@ namespace WeltaRia.Data
                     // GridSize and the two frame values below follow the same parsing rules as the
                     // pane thicknesses: invariant culture, null becomes 0m, and an empty string
                     // throws.
-                    case NFRCFields.dGridSize:
+                    case NFRCFields.GridSize:
                         GridSize = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dFrameEmissivity:
+                    case NFRCFields.FrameEmissivity:
                         FrameEmissivity = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.dFrameAbsorptance:
+                    case NFRCFields.FrameAbsorptance:
                         FrameAbsorptance = Convert.ToDecimal(value, CultureInfo.InvariantCulture);
                         break;
-                    case NFRCFields.ibFrameCode:
+                    case NFRCFields.FrameCode:
                         if (hasID)
                             FrameCodeID = id;
                         else if (hasValue)
                             FrameCode = value;
                         break;
-                    case NFRCFields.ibSashCode:
+                    case NFRCFields.SashCode:
                         if (hasID)
                             SashCodeID = id;
                         else if (hasValue)
                             SashCode = value;
                         break;
-                    case NFRCFields.ibDoorDescription:
+                    case NFRCFields.DoorDescription:
                         if (hasID)
                             DoorDescriptionID = id;
                         else if (hasValue)
                             DoorDescription = value;
                         break;
-                    case NFRCFields.ibDoorCoreFill:
+                    case NFRCFields.DoorCoreFill:
                         if (hasID)
                             DoorCoreFillID = id;
                         else if (hasValue)
                             DoorCoreFill = value;
                         break;
-                    case NFRCFields.ibDoorSubstructure:
+                    case NFRCFields.DoorSubstructure:
                         if (hasID)
                             DoorSubstructureID = id;
                         else if (hasValue)
                             DoorSubstructure = value;
                         break;
-                    case NFRCFields.ibDoorSkinMaterial:
+                    case NFRCFields.DoorSkinMaterial:
                         if (hasID)
                             DoorSkinMaterialID = id;
                         else if (hasValue)
                             DoorSkinMaterial = value;
                         break;
-                    case NFRCFields.ibDoorPanelMaterial:
+                    case NFRCFields.DoorPanelMaterial:
                         if (hasID)
                             DoorPanelMaterialID = id;
                         else if (hasValue)
                             DoorPanelMaterial = value;
                         break;
-                    case NFRCFields.ibExtraCode1:
+                    case NFRCFields.ExtraCode1:
                         if (hasID)
                             ExtraCode1ID = id;
                         else if (hasValue)
                             ExtraCode1 = value;
                         break;
-                    case NFRCFields.ibExtraCode2:
+                    case NFRCFields.ExtraCode2:
                         if (hasID)
                             ExtraCode2ID = id;
                         else if (hasValue)
                             ExtraCode2 = value;
                         break;
-                    case NFRCFields.ibExtraCode3:
+                    case NFRCFields.ExtraCode3:
                         if (hasID)
                             ExtraCode3ID = id;
                         else if (hasValue)
                             ExtraCode3 = value;
                         break;
-                    case NFRCFields.ibExtraCode4:
+                    case NFRCFields.ExtraCode4:
                         if (hasID)
                             ExtraCode4ID = id;
                         else if (hasValue)
                             ExtraCode4 = value;
                         break;
-                    case NFRCFields.ibExtraCode5:
+                    case NFRCFields.ExtraCode5:
                         if (hasID)
                             ExtraCode5ID = id;
                         else if (hasValue)
                             ExtraCode5 = value;
                         break;
-                    case NFRCFields.ibExtraCode6:
+                    case NFRCFields.ExtraCode6:
                         if (hasID)
                             ExtraCode6ID = id;
                         else if (hasValue)
                             ExtraCode6 = value;
                         break;
-                    case NFRCFields.ibExtraCode7:
+                    case NFRCFields.ExtraCode7:
                         if (hasID)
                             ExtraCode7ID = id;
                         else if (hasValue)
                             ExtraCode7 = value;
                         break;
-                    case NFRCFields.ibExtraCode8:
+                    case NFRCFields.ExtraCode8:
                         if (hasID)
                             ExtraCode8ID = id;
                         else if (hasValue)
                             ExtraCode8 = value;
                         break;
-                    case NFRCFields.ibExtraCode9:
+                    case NFRCFields.ExtraCode9:
                         if (hasID)
                             ExtraCode9ID = id;
                         else if (hasValue)
                             ExtraCode9 = value;
                         break;
-                    case NFRCFields.ibExtraCode10:
+                    case NFRCFields.ExtraCode10:
                         if (hasID)
                             ExtraCode10ID = id;
                         else if (hasValue)
                             ExtraCode10 = value;
                         break;
-                    case NFRCFields.ibExtraCode11:
+                    case NFRCFields.ExtraCode11:
                         if (hasID)
                             ExtraCode11ID = id;
                         else if (hasValue)
                             ExtraCode11 = value;
                         break;
-                    case NFRCFields.ibExtraCode12:
+                    case NFRCFields.ExtraCode12:
                         if (hasID)
                             ExtraCode12ID = id;
                         else if (hasValue)

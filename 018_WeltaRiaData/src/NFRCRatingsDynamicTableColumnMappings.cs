@@ -88,12 +88,12 @@ namespace WeltaRia.Data
                         {
                             // The CPD identifier columns carry the numeric IDs. The alphanumeric
                             // forms are kept in the CPD dictionaries above.
-                            V = NFRCFields.CPDManufacturerIdentifierID;
+                            V = NFRCFields.CPDManufacturerIdentifier;
                             break;
                         }
                     case "CPDIACODEID":
                         {
-                            V = NFRCFields.CPDIACodeID;
+                            V = NFRCFields.CPDIACode;
                             break;
                         }
                     case "CPDPRODUCTLINENUMBER":
@@ -158,377 +158,377 @@ namespace WeltaRia.Data
                         }
                     case "PANETHICKNESS1DEC":
                         {
-                            V = NFRCFields.PaneThickness1Dec;
+                            V = NFRCFields.PaneThickness1;
                             break;
                         }
                     case "PANETHICKNESS2DEC":
                         {
-                            V = NFRCFields.PaneThickness2Dec;
+                            V = NFRCFields.PaneThickness2;
                             break;
                         }
                     case "PANETHICKNESS3DEC":
                         {
-                            V = NFRCFields.PaneThickness3Dec;
+                            V = NFRCFields.PaneThickness3;
                             break;
                         }
                     case "PANETHICKNESS4DEC":
                         {
-                            V = NFRCFields.PaneThickness4Dec;
+                            V = NFRCFields.PaneThickness4;
                             break;
                         }
                     case "PANETHICKNESS5DEC":
                         {
-                            V = NFRCFields.PaneThickness5Dec;
+                            V = NFRCFields.PaneThickness5;
                             break;
                         }
                     case "PANETHICKNESS6DEC":
                         {
-                            V = NFRCFields.PaneThickness6Dec;
+                            V = NFRCFields.PaneThickness6;
                             break;
                         }
                     case "PANETHICKNESS7DEC":
                         {
-                            V = NFRCFields.PaneThickness7Dec;
+                            V = NFRCFields.PaneThickness7;
                             break;
                         }
                     case "PANETHICKNESS8DEC":
                         {
-                            V = NFRCFields.PaneThickness8Dec;
+                            V = NFRCFields.PaneThickness8;
                             break;
                         }
                     case "GAPWIDTH1DEC":
                         {
-                            V = NFRCFields.GapWidth1Dec;
+                            V = NFRCFields.GapWidth1;
                             break;
                         }
                     case "GAPWIDTH2DEC":
                         {
-                            V = NFRCFields.GapWidth2Dec;
+                            V = NFRCFields.GapWidth2;
                             break;
                         }
                     case "GAPWIDTH3DEC":
                         {
-                            V = NFRCFields.GapWidth3Dec;
+                            V = NFRCFields.GapWidth3;
                             break;
                         }
                     case "GAPWIDTH4DEC":
                         {
-                            V = NFRCFields.GapWidth4Dec;
+                            V = NFRCFields.GapWidth4;
                             break;
                         }
                     case "GAPWIDTH5DEC":
                         {
-                            V = NFRCFields.GapWidth5Dec;
+                            V = NFRCFields.GapWidth5;
                             break;
                         }
                     case "GAPWIDTH6DEC":
                         {
-                            V = NFRCFields.GapWidth6Dec;
+                            V = NFRCFields.GapWidth6;
                             break;
                         }
                     case "GAPWIDTH7DEC":
                         {
-                            V = NFRCFields.GapWidth7Dec;
+                            V = NFRCFields.GapWidth7;
                             break;
                         }
                     case "GAPFILL1ID":
                         {
-                            V = NFRCFields.GapFill1ID;
+                            V = NFRCFields.GapFill1;
                             break;
                         }
                     case "GAPFILL2ID":
                         {
-                            V = NFRCFields.GapFill2ID;
+                            V = NFRCFields.GapFill2;
                             break;
                         }
                     case "GAPFILL3ID":
                         {
-                            V = NFRCFields.GapFill3ID;
+                            V = NFRCFields.GapFill3;
                             break;
                         }
                     case "GAPFILL4ID":
                         {
-                            V = NFRCFields.GapFill4ID;
+                            V = NFRCFields.GapFill4;
                             break;
                         }
                     case "GAPFILL5ID":
                         {
-                            V = NFRCFields.GapFill5ID;
+                            V = NFRCFields.GapFill5;
                             break;
                         }
                     case "GAPFILL6ID":
                         {
-                            V = NFRCFields.GapFill6ID;
+                            V = NFRCFields.GapFill6;
                             break;
                         }
                     case "GAPFILL7ID":
                         {
-                            V = NFRCFields.GapFill7ID;
+                            V = NFRCFields.GapFill7;
                             break;
                         }
                     case "GAPFILLPCT1ID":
                         {
-                            V = NFRCFields.GapFillPct1ID;
+                            V = NFRCFields.GapFillPct1;
                             break;
                         }
                     case "GAPFILLPCT2ID":
                         {
-                            V = NFRCFields.GapFillPct2ID;
+                            V = NFRCFields.GapFillPct2;
                             break;
                         }
                     case "GAPFILLPCT3ID":
                         {
-                            V = NFRCFields.GapFillPct3ID;
+                            V = NFRCFields.GapFillPct3;
                             break;
                         }
                     case "GAPFILLPCT4ID":
                         {
-                            V = NFRCFields.GapFillPct4ID;
+                            V = NFRCFields.GapFillPct4;
                             break;
                         }
                     case "GAPFILLPCT5ID":
                         {
-                            V = NFRCFields.GapFillPct5ID;
+                            V = NFRCFields.GapFillPct5;
                             break;
                         }
                     case "GAPFILLPCT6ID":
                         {
-                            V = NFRCFields.GapFillPct6ID;
+                            V = NFRCFields.GapFillPct6;
                             break;
                         }
                     case "GAPFILLPCT7ID":
                         {
-                            V = NFRCFields.GapFillPct7ID;
+                            V = NFRCFields.GapFillPct7;
                             break;
                         }
                     case "EMISSIVITYSURFACE1DEC":
                         {
-                            V = NFRCFields.EmissivitySurface1Dec;
+                            V = NFRCFields.EmissivitySurface1;
                             break;
                         }
                     case "EMISSIVITYSURFACE2DEC":
                         {
-                            V = NFRCFields.EmissivitySurface2Dec;
+                            V = NFRCFields.EmissivitySurface2;
                             break;
                         }
                     case "EMISSIVITYSURFACE3DEC":
                         {
-                            V = NFRCFields.EmissivitySurface3Dec;
+                            V = NFRCFields.EmissivitySurface3;
                             break;
                         }
                     case "EMISSIVITYSURFACE4DEC":
                         {
-                            V = NFRCFields.EmissivitySurface4Dec;
+                            V = NFRCFields.EmissivitySurface4;
                             break;
                         }
                     case "EMISSIVITYSURFACE5DEC":
                         {
-                            V = NFRCFields.EmissivitySurface5Dec;
+                            V = NFRCFields.EmissivitySurface5;
                             break;
                         }
                     case "EMISSIVITYSURFACE6DEC":
                         {
-                            V = NFRCFields.EmissivitySurface6Dec;
+                            V = NFRCFields.EmissivitySurface6;
                             break;
                         }
                     case "EMISSIVITYSURFACE7DEC":
                         {
-                            V = NFRCFields.EmissivitySurface7Dec;
+                            V = NFRCFields.EmissivitySurface7;
                             break;
                         }
                     case "EMISSIVITYSURFACE8DEC":
                         {
-                            V = NFRCFields.EmissivitySurface8Dec;
+                            V = NFRCFields.EmissivitySurface8;
                             break;
                         }
                     case "EMISSIVITYSURFACE9DEC":
                         {
-                            V = NFRCFields.EmissivitySurface9Dec;
+                            V = NFRCFields.EmissivitySurface9;
                             break;
                         }
                     case "EMISSIVITYSURFACE10DEC":
                         {
-                            V = NFRCFields.EmissivitySurface10Dec;
+                            V = NFRCFields.EmissivitySurface10;
                             break;
                         }
                     case "EMISSIVITYSURFACE11DEC":
                         {
-                            V = NFRCFields.EmissivitySurface11Dec;
+                            V = NFRCFields.EmissivitySurface11;
                             break;
                         }
                     case "EMISSIVITYSURFACE12DEC":
                         {
-                            V = NFRCFields.EmissivitySurface12Dec;
+                            V = NFRCFields.EmissivitySurface12;
                             break;
                         }
                     case "EMISSIVITYSURFACE13DEC":
                         {
-                            V = NFRCFields.EmissivitySurface13Dec;
+                            V = NFRCFields.EmissivitySurface13;
                             break;
                         }
                     case "EMISSIVITYSURFACE14DEC":
                         {
-                            V = NFRCFields.EmissivitySurface14Dec;
+                            V = NFRCFields.EmissivitySurface14;
                             break;
                         }
                     case "EMISSIVITYSURFACE15DEC":
                         {
-                            V = NFRCFields.EmissivitySurface15Dec;
+                            V = NFRCFields.EmissivitySurface15;
                             break;
                         }
                     case "EMISSIVITYSURFACE16DEC":
                         {
-                            V = NFRCFields.EmissivitySurface16Dec;
+                            V = NFRCFields.EmissivitySurface16;
                             break;
                         }
                     case "TINTCODEID":
                         {
-                            V = NFRCFields.TintCodeID;
+                            V = NFRCFields.TintCode;
                             break;
                         }
                     case "SPACERCODEID":
                         {
-                            V = NFRCFields.SpacerCodeID;
+                            V = NFRCFields.SpacerCode;
                             break;
                         }
                     case "GRIDCODEID":
                         {
-                            V = NFRCFields.GridCodeID;
+                            V = NFRCFields.GridCode;
                             break;
                         }
                     case "GRIDSIZEDEC":
                         {
-                            V = NFRCFields.GridSizeDec;
+                            V = NFRCFields.GridSize;
                             break;
                         }
                     case "FRAMEEMISSIVITYDEC":
                         {
-                            V = NFRCFields.FrameEmissivityDec;
+                            V = NFRCFields.FrameEmissivity;
                             break;
                         }
                     case "FRAMEABSORPTANCEDEC":
                         {
-                            V = NFRCFields.FrameAbsorptanceDec;
+                            V = NFRCFields.FrameAbsorptance;
                             break;
                         }
                     case "FRAMECODEID":
                         {
-                            V = NFRCFields.FrameCodeID;
+                            V = NFRCFields.FrameCode;
                             break;
                         }
                     case "SASHCODEID":
                         {
-                            V = NFRCFields.SashCodeID;
+                            V = NFRCFields.SashCode;
                             break;
                         }
                     case "DOORDESCRIPTIONID":
                         {
-                            V = NFRCFields.DoorDescriptionID;
+                            V = NFRCFields.DoorDescription;
                             break;
                         }
                     case "DOORCOREFILLID":
                         {
-                            V = NFRCFields.DoorCoreFillID;
+                            V = NFRCFields.DoorCoreFill;
                             break;
                         }
                     case "DOORSUBSTRUCTUREID":
                         {
-                            V = NFRCFields.DoorSubstructureID;
+                            V = NFRCFields.DoorSubstructure;
                             break;
                         }
                     case "DOORSKINMATERIALID":
                         {
-                            V = NFRCFields.DoorSkinMaterialID;
+                            V = NFRCFields.DoorSkinMaterial;
                             break;
                         }
                     case "DOORPANELMATERIALID":
                         {
-                            V = NFRCFields.DoorPanelMaterialID;
+                            V = NFRCFields.DoorPanelMaterial;
                             break;
                         }
                     case "OUTPUTUFACTORDEC":
                         {
-                            V = NFRCFields.OutputUfactorDec;
+                            V = NFRCFields.UFactor;
                             break;
                         }
                     case "OUTPUTSHGCDEC":
                         {
-                            V = NFRCFields.OutputSHGCDec;
+                            V = NFRCFields.SHGC;
                             break;
                         }
                     case "OUTPUTVTDEC":
                         {
-                            V = NFRCFields.OutputVTDec;
+                            V = NFRCFields.VT;
                             break;
                         }
                     case "OUTPUTCR":
                         {
-                            V = NFRCFields.OutputCR;
+                            V = NFRCFields.CR;
                             break;
                         }
                     case "OUTPUTEXTRAFIELDS":
                         {
-                            V = NFRCFields.OutputExtraFields;
+                            V = NFRCFields.ExtraFields;
                             break;
                         }
                     case "EXTRACODE1ID":
                         {
-                            V = NFRCFields.ExtraCode1ID;
+                            V = NFRCFields.ExtraCode1;
                             break;
                         }
                     case "EXTRACODE2ID":
                         {
-                            V = NFRCFields.ExtraCode2ID;
+                            V = NFRCFields.ExtraCode2;
                             break;
                         }
                     case "EXTRACODE3ID":
                         {
-                            V = NFRCFields.ExtraCode3ID;
+                            V = NFRCFields.ExtraCode3;
                             break;
                         }
                     case "EXTRACODE4ID":
                         {
-                            V = NFRCFields.ExtraCode4ID;
+                            V = NFRCFields.ExtraCode4;
                             break;
                         }
                     case "EXTRACODE5ID":
                         {
-                            V = NFRCFields.ExtraCode5ID;
+                            V = NFRCFields.ExtraCode5;
                             break;
                         }
                     case "EXTRACODE6ID":
                         {
-                            V = NFRCFields.ExtraCode6ID;
+                            V = NFRCFields.ExtraCode6;
                             break;
                         }
                     case "EXTRACODE7ID":
                         {
-                            V = NFRCFields.ExtraCode7ID;
+                            V = NFRCFields.ExtraCode7;
                             break;
                         }
                     case "EXTRACODE8ID":
                         {
-                            V = NFRCFields.ExtraCode8ID;
+                            V = NFRCFields.ExtraCode8;
                             break;
                         }
                     case "EXTRACODE9ID":
                         {
-                            V = NFRCFields.ExtraCode9ID;
+                            V = NFRCFields.ExtraCode9;
                             break;
                         }
                     case "EXTRACODE10ID":
                         {
-                            V = NFRCFields.ExtraCode10ID;
+                            V = NFRCFields.ExtraCode10;
                             break;
                         }
                     case "EXTRACODE11ID":
                         {
-                            V = NFRCFields.ExtraCode11ID;
+                            V = NFRCFields.ExtraCode11;
                             break;
                         }
                     case "EXTRACODE12ID":
                         {
-                            V = NFRCFields.ExtraCode12ID;
+                            V = NFRCFields.ExtraCode12;
                             break;
                         }
                     default:

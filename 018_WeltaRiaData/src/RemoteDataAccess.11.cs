@@ -672,7 +672,7 @@ namespace WeltaRia.Data
                     // the shared cache entry.
                     oMWG.WrappingDLL = oWCacheClass.WrappingCacheClass[WrapID].Clone(this);
                     bHasPKCache = true;
-                    DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.Wrapping, WrapID.ToString(), true, oMWG.WrappingDLL, this.m_oAppConfig,
+                    DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.Wrap, WrapID.ToString(), true, oMWG.WrappingDLL, this.m_oAppConfig,
                         CreatingPKCache, m_iCurrentBrandID, m_oPKDataCache.PKCacheUsedExclusions);
                 }
                 else
@@ -682,7 +682,7 @@ namespace WeltaRia.Data
                     // not counted as a miss.
                     if (oWCacheClass != null)
                     {
-                        DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.Wrapping, WrapID.ToString(), false, oMWG.WrappingDLL, this.m_oAppConfig,
+                        DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.Wrap, WrapID.ToString(), false, oMWG.WrappingDLL, this.m_oAppConfig,
                             CreatingPKCache, m_iCurrentBrandID, m_oPKDataCache.PKCacheUsedExclusions);
                     }
                 }

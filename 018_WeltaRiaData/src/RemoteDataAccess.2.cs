@@ -352,7 +352,7 @@ namespace WeltaRia.Data
                                 DataAccessStatic.WritePKCacheError(drDLLInfo, ex, this.m_oAppConfig);
                             }
                             break;
-                        case PKDLLTypes.WindowSet:
+                        case PKDLLTypes.Windowset:
                             try
                             {
                                 // Window sets and wrappings have no limit check and no MRU number,
@@ -365,7 +365,7 @@ namespace WeltaRia.Data
                                 DataAccessStatic.WritePKCacheError(drDLLInfo, ex, this.m_oAppConfig);
                             }
                             break;
-                        case PKDLLTypes.Wrapping:
+                        case PKDLLTypes.Wrap:
                             try
                             {
                                 // Only the WrappingDLL of the mull window group is cached, not the

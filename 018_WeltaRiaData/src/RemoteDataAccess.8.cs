@@ -53,7 +53,7 @@ namespace WeltaRia.Data
           {
             ((Dictionary<int, WindowCacheInfo>)oPKCachedData.WindowCacheClass)[WID].MRUNumber =
               m_oPKDataCache.CurrentWindowMRUNumber;
-            DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.PKDLLWindow, WID.ToString(), true,
+            DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.Window, WID.ToString(), true,
                                                  oWindow, m_oAppConfig, CreatingPKCache, m_iCurrentBrandID,
                                                  m_oPKDataCache.PKCacheUsedExclusions,
                                                  ((Dictionary<int, WindowCacheInfo>)oPKCachedData.WindowCacheClass)[
@@ -250,7 +250,7 @@ namespace WeltaRia.Data
             // from it. Both caches store a clone, so later changes to the returned object do not
             // reach the cached copy. This condition reads m_oAppConfig without a null check
             // whenever oPKCachedData is non-null.
-            if (((oPKCachedData == null) || (m_oAppConfig.PKCacheExclusion.Contains(PKDLLTypes.PKDLLWindow))))
+            if (((oPKCachedData == null) || (m_oAppConfig.PKCacheExclusion.Contains(PKDLLTypes.Window))))
             {
               oCache.AddData(oWindow.Clone(), WID);
             }
@@ -259,9 +259,9 @@ namespace WeltaRia.Data
               // Misses are logged and counted only outside PK cache creation, and only when
               // windows are not in the used-exclusions list.
               if (!CreatingPKCache && (m_oAppConfig != null) && (oPKCachedData != null) &&
-                  (!m_oPKDataCache.PKCacheUsedExclusions.Contains(PKDLLTypes.PKDLLWindow)))
+                  (!m_oPKDataCache.PKCacheUsedExclusions.Contains(PKDLLTypes.Window)))
               {
-                DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.PKDLLWindow, WID.ToString(), false,
+                DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.Window, WID.ToString(), false,
                                                      oWindow, m_oAppConfig, CreatingPKCache, m_iCurrentBrandID,
                                                      m_oPKDataCache.PKCacheUsedExclusions);
                 // A WindowLimit of zero or less disables adding windows to the PK cache, although
@@ -276,7 +276,7 @@ namespace WeltaRia.Data
                     new WindowCacheInfo((AWindow)oWindow.Clone(),
                                         Assembly.GetAssembly(((object)oWindow).GetType()), iMRUNumber, WID,
                                         m_iCurrentBrandID));
-                  DataAccessStatic.LogPKCacheClassAdd(PKDLLTypes.PKDLLWindow, WID.ToString(),
+                  DataAccessStatic.LogPKCacheClassAdd(PKDLLTypes.Window, WID.ToString(),
                                                       oWindow, m_oAppConfig, m_iCurrentBrandID, iMRUNumber);
                   m_oPKDataCache.AllCachedWindows.Add(
                     ((Dictionary<int, WindowCacheInfo>)oPKCachedData.WindowCacheClass)[WID]);
@@ -507,7 +507,7 @@ namespace WeltaRia.Data
           AWindowset windowSet = oPKCachedData.WindowSetCacheClass[WSID];
           oWindowSet = windowSet.Clone(this);
           DataAccessStatic.FillWindowSetProperties(oWindowSet, this);
-          DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.PKDLLWindowset, WSID.ToString(), true, windowSet,
+          DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.Windowset, WSID.ToString(), true, windowSet,
                                                m_oAppConfig, CreatingPKCache, m_iCurrentBrandID,
                                                m_oPKDataCache.PKCacheUsedExclusions);
         }
@@ -569,7 +569,7 @@ namespace WeltaRia.Data
                 oWindowSet = (AWindowset)GetWindowSetClass(WSID, sMoniker);
                 if (oPKCachedData != null)
                 {
-                  DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.PKDLLWindowset, WSID.ToString(), false, oWindowSet,
+                  DataAccessStatic.LogPKCacheHitOrMiss(PKDLLTypes.Windowset, WSID.ToString(), false, oWindowSet,
                     m_oAppConfig, CreatingPKCache, m_iCurrentBrandID, m_oPKDataCache.PKCacheUsedExclusions);
                 }
 

@@ -459,7 +459,7 @@ namespace WeltaRia.Data
 			libraryobject = null;
 			debugmode = false;
 			
-			UserType = ManufacturerMeasurementTypes.Domestic;
+			UserType = ManufacturerMeasurementTypes.Imperial;
 			m_bNewDimPricingTable = false;
 
 			m_TemplatedWindowCache = new ZALDETIACacheGeneric<string, AWindow>();

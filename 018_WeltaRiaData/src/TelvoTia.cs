@@ -345,7 +345,7 @@ namespace WeltaRia.Data
                                 break;
                             // Parametrics, windowsets and wrappings are always loaded and stored
                             // by DLL name in a dictionary, with no limit applied.
-                            case PKDLLTypes.ParametricAssembly:
+                            case PKDLLTypes.Parametric:
                                 dllCache = pkCache.ParametricCacheAssembly;
                                 sDLLDirectory = m_sParametricDirectory;
                                 break;
@@ -359,7 +359,7 @@ namespace WeltaRia.Data
                                 dllCache = pkCache.WindowsetCacheAssembly;
                                 sDLLDirectory = m_sWindowsetDirectory;
                                 break;
-                            case PKDLLTypes.Wrapping:
+                            case PKDLLTypes.Wrap:
                                 dllCache = pkCache.WrappingCacheAssembly;
                                 sDLLDirectory = m_sWrappingDirectory;
                                 break;
@@ -380,7 +380,7 @@ namespace WeltaRia.Data
                             case PKDLLTypes.Library:
                                 sDLLDirectory = m_sLibraryDirectory;
                                 break;
-                            case PKDLLTypes.Windowgroup:
+                            case PKDLLTypes.WindowGroup:
                                 sDLLDirectory = m_WindowgroupDirectory;
                                 returnNullOnLoadError = true;
                                 break;
@@ -471,7 +471,7 @@ namespace WeltaRia.Data
                                     case PKDLLTypes.Library:
                                         pkCache.LibraryAssembly = assy;
                                         break;
-                                    case PKDLLTypes.Windowgroup:
+                                    case PKDLLTypes.WindowGroup:
                                         // This may store null, because window groups load with
                                         // returnNullOnLoadError set.
                                         pkCache.WindowGroupAssembly = assy;
@@ -959,7 +959,7 @@ namespace WeltaRia.Data
             }
             else
             {
-                assyForWrap = this.LoadVBNETAssembly("WRAP" + WrapID.ToString() + ".dll", PKDLLTypes.Wrapping, m_sWrappingDirectory, false);
+                assyForWrap = this.LoadVBNETAssembly("WRAP" + WrapID.ToString() + ".dll", PKDLLTypes.Wrap, m_sWrappingDirectory, false);
             }
 
             if (assyForWrap != null)
@@ -1059,7 +1059,7 @@ namespace WeltaRia.Data
             }
             else
             {
-                assyForParametric = this.LoadVBNETAssembly("P" + GetFileNameFromMoniker(Moniker) + ".dll", PKDLLTypes.ParametricAssembly, m_sParametricDirectory, false);
+                assyForParametric = this.LoadVBNETAssembly("P" + GetFileNameFromMoniker(Moniker) + ".dll", PKDLLTypes.Parametric, m_sParametricDirectory, false);
             }
 
             if (assyForParametric != null)
@@ -1182,7 +1182,7 @@ namespace WeltaRia.Data
                 }
                 else
                 {
-                    assyForWindowGroup = this.LoadVBNETAssembly("WindowGroup.dll", PKDLLTypes.Windowgroup, m_WindowgroupDirectory, false);
+                    assyForWindowGroup = this.LoadVBNETAssembly("WindowGroup.dll", PKDLLTypes.WindowGroup, m_WindowgroupDirectory, false);
                 }
 
                 if (assyForWindowGroup != null)
@@ -1358,7 +1358,7 @@ namespace WeltaRia.Data
         private void LogPKCacheAssemblyLoading(PKDLLTypes dllType, int dllID, Assembly assembly)
         {
             // The bit test lets several log levels be combined in one flags value.
-            if ((int)(this.m_eTraceLog & PKCacheLogLevels.Assembly) == (int)PKCacheLogLevels.Assembly)
+            if ((int)(this.m_eTraceLog & PKCacheLogLevels.AssemblyLoading) == (int)PKCacheLogLevels.AssemblyLoading)
             {
                 string info;
                 if (assembly != null)
@@ -1379,7 +1379,7 @@ namespace WeltaRia.Data
 
         private void LogPKCacheMRULoading(PKDLLTypes dllType, int dllID, int brandID)
         {
-            if ((int)(this.m_eTraceLog & PKCacheLogLevels.MRU) == (int)PKCacheLogLevels.MRU)
+            if ((int)(this.m_eTraceLog & PKCacheLogLevels.MRUPreLoad) == (int)PKCacheLogLevels.MRUPreLoad)
             {
                 string info = "Brand=" + brandID.ToString();
                 info = info + "; ID=" + dllID.ToString();

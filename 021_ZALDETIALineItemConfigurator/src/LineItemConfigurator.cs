@@ -1085,7 +1085,7 @@ namespace ZALDETIA.LineItemConfigurator {
 
     public CommonLibrary.QuoteSpecialOrderApprovalChanges ForceQuoteSpecialOrderApproval {
       get {
-        return CommonLibrary.QuoteSpecialOrderApprovalChanges.None;
+        return CommonLibrary.QuoteSpecialOrderApprovalChanges.NoChange;
       }
       set {
       }

@@ -153,7 +153,7 @@ Partial Public Class NonCS_DimensionLogic
     ''' </summary>
     Overridable Sub FromTakeoffAfterProductSelection(ByVal Parameters As FromTakeoffAfterProductSelectionParameters)
         Dim DefaultTipToTip As TipToTipTypes = TipToTipTypes.TOFTOF
-        Dim TouchQuoteMeasurementType As ManufacturerMeasurementTypes = ManufacturerMeasurementTypes.Inches
+        Dim TouchQuoteMeasurementType As ManufacturerMeasurementTypes = ManufacturerMeasurementTypes.ImperialInches
         Dim HasMeasurementType As Boolean = False
         Dim TouchQuoteHeight As Decimal = 0
         Dim TouchQuoteWidth As Decimal = 0

@@ -288,7 +288,7 @@ Partial Public Class NonCS_DimensionLogic
                 If (failedDim IsNot Nothing AndAlso Not failedDim.Locked) Then
                     If failedDim.Visible AndAlso (failedDim.QuestionType = d.QuestionType) Then
                         Select Case failedDim.QuestionType
-                            Case QuestionTypes.Numeric
+                            Case QuestionTypes.FreeNumeric
                                 wset.TrackDimensionChange(failedDim, d.Value, AnsweredBy.User)
                                 failedList.Remove(d)
                                 Continue For

@@ -374,7 +374,7 @@ Partial Public Class NonCS_DimensionLogic
                 If SavedDim Is Nothing Then
                 Else
                     Select Case OldDimension.QuestionType
-                        Case QuestionTypes.Numeric, QuestionTypes.Toggle
+                        Case QuestionTypes.FreeNumeric, QuestionTypes.Toggle
                             SavedDim.SetValueAndAnsweredBy(OldDimension.Value(), AnsweredBy.Logic)
                         Case QuestionTypes.Bullet, QuestionTypes.DropDown
                             SavedDim.SetCurrentAnswerAndAnsweredBy(OldDimension.CurrentAnswer, AnsweredBy.Logic)
@@ -392,7 +392,7 @@ Partial Public Class NonCS_DimensionLogic
                 SavedDim = Windowset.Dimensions(OldDim.BackendName())
                 If SavedDim IsNot Nothing Then
                     Select Case OldDim.QuestionType
-                        Case QuestionTypes.Numeric, QuestionTypes.Toggle
+                        Case QuestionTypes.FreeNumeric, QuestionTypes.Toggle
                             SavedDim.SetValueAndAnsweredBy(OldDim.Value(), AnsweredBy.Logic)
                         Case QuestionTypes.Bullet, QuestionTypes.DropDown
                             SavedDim.SetCurrentAnswerAndAnsweredBy(OldDim.CurrentAnswer, AnsweredBy.Logic)

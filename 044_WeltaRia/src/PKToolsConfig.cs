@@ -184,8 +184,8 @@ namespace WeltaRia
             m_sPOLineControlAssembly = null;
             m_sPOLineControlAssemblyPath = null;
             m_sPOLineControlClass = null;
-            m_eDisplayType = ManufacturerMeasurementTypes.English;
-            m_eBackendType = ManufacturerMeasurementTypes.English;
+            m_eDisplayType = ManufacturerMeasurementTypes.Imperial;
+            m_eBackendType = ManufacturerMeasurementTypes.Imperial;
             m_BackendTypeSet = false;
             m_DisplayTypeSet = false;
 

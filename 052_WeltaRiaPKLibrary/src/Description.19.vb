@@ -463,7 +463,7 @@ Partial Public Class Description
                                 End If
                                 Pre_Value = False
                                 'Numeric QUESTION!
-                            Case QuestionTypes.Numeric
+                            Case QuestionTypes.FreeNumeric
                                 ' Other numeric questions keep Pre_Value True and go through
                                 ' the answer handling below if they have an answer.
                                 If qu.BackendName = "Keyed Alike with" Then

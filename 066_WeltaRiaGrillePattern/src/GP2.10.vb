@@ -64,7 +64,7 @@ Partial Public Class GP2
             AddAnswerToQuestionStructure(tempQts, "None", True)
             alQTS.Add(tempQts)
 
-            tempQts = CreateQuestionStructure("Ladder Count", QuestionTypes.Numeric, True)
+            tempQts = CreateQuestionStructure("Ladder Count", QuestionTypes.FreeNumeric, True)
             AddAnswerToQuestionStructure(tempQts, "1", True, 1)
             AddAnswerToQuestionStructure(tempQts, "2", True, 2)
             AddAnswerToQuestionStructure(tempQts, "3", True, 3)
@@ -93,7 +93,7 @@ Partial Public Class GP2
             AddAnswerToQuestionStructure(tempQts, "Custom Aligned", True)
             alQTS.Add(tempQts)
 
-            tempQts = CreateQuestionStructure("Number Wide", QuestionTypes.Numeric, True)
+            tempQts = CreateQuestionStructure("Number Wide", QuestionTypes.FreeNumeric, True)
             For iCount = 0 To 20
                 ' The Integer is converted to the answer name, giving 21 answers "0" to "20"
                 ' with matching float values.
@@ -106,20 +106,20 @@ Partial Public Class GP2
             AddAnswerToQuestionStructure(tempQts, "Yes", True)
             alQTS.Add(tempQts)
 
-            tempQts = CreateQuestionStructure("Number High", QuestionTypes.Numeric, True)
+            tempQts = CreateQuestionStructure("Number High", QuestionTypes.FreeNumeric, True)
             For iCount = 0 To 20
                 AddAnswerToQuestionStructure(tempQts, iCount, True, iCount)
             Next
             alQTS.Add(tempQts)
 
-            tempQts = CreateQuestionStructure("Number of Spokes", QuestionTypes.Numeric, False)
+            tempQts = CreateQuestionStructure("Number of Spokes", QuestionTypes.FreeNumeric, False)
             For iCount = 0 To 20
                 AddAnswerToQuestionStructure(tempQts, iCount, True, iCount)
             Next
             alQTS.Add(tempQts)
 
             'Assembly Defaults questions
-            tempQts = CreateQuestionStructure("Support Bars", QuestionTypes.Numeric, False)
+            tempQts = CreateQuestionStructure("Support Bars", QuestionTypes.FreeNumeric, False)
             AddAnswerToQuestionStructure(tempQts, "Stub Supports", True)
             AddAnswerToQuestionStructure(tempQts, "Full Supports", True)
             alQTS.Add(tempQts)
@@ -140,7 +140,7 @@ Partial Public Class GP2
             alQTS.Add(tempQts)
 
             'Assembly Defaults questions
-            tempQts = CreateQuestionStructure("Ladder Count Head", QuestionTypes.Numeric, False)
+            tempQts = CreateQuestionStructure("Ladder Count Head", QuestionTypes.FreeNumeric, False)
             ' Four answers, 0 to 3. The head, sill, left and right ladder counts share this
             ' range, while Ladder Count offers only 1 to 3.
             For iCount = 0 To 3
@@ -148,19 +148,19 @@ Partial Public Class GP2
             Next
             alQTS.Add(tempQts)
 
-            tempQts = CreateQuestionStructure("Ladder Count Sill", QuestionTypes.Numeric, False)
+            tempQts = CreateQuestionStructure("Ladder Count Sill", QuestionTypes.FreeNumeric, False)
             For iCount = 0 To 3
                 AddAnswerToQuestionStructure(tempQts, iCount, True, iCount)
             Next
             alQTS.Add(tempQts)
 
-            tempQts = CreateQuestionStructure("Ladder Count Left", QuestionTypes.Numeric, False)
+            tempQts = CreateQuestionStructure("Ladder Count Left", QuestionTypes.FreeNumeric, False)
             For iCount = 0 To 3
                 AddAnswerToQuestionStructure(tempQts, iCount, True, iCount)
             Next
             alQTS.Add(tempQts)
 
-            tempQts = CreateQuestionStructure("Ladder Count Right", QuestionTypes.Numeric, False)
+            tempQts = CreateQuestionStructure("Ladder Count Right", QuestionTypes.FreeNumeric, False)
             For iCount = 0 To 3
                 AddAnswerToQuestionStructure(tempQts, iCount, True, iCount)
             Next
@@ -436,7 +436,7 @@ Partial Public Class GP2
         'via validate_questions()
 
         Select Case oQ.QuestionType
-            Case QuestionTypes.Numeric, QuestionTypes.Enumerated
+            Case QuestionTypes.FreeNumeric, QuestionTypes.Enumerated
                 'ensure a current answer exists
                 If oQ.CurrentAnswer Is Nothing Then
                     For Each a As Answer In oQ.Answers

@@ -199,7 +199,7 @@ Partial Public Class GP2
                                     End If
                                 End If
                             Else
-                                If selectedquestion.QuestionType = QuestionTypes.Numeric Then
+                                If selectedquestion.QuestionType = QuestionTypes.FreeNumeric Then
                                     selectedquestion.CurrentFloatValue = changedquestion.CurrentFloatValue
                                 Else
                                     selectedquestion.CurrentStringValue = changedquestion.CurrentStringValue

@@ -328,7 +328,7 @@ Partial Public Class GP12
             Q = New Question
             Q.BackendName = "Standard"
             Q.DisplayName = Q.BackendName
-            Q.QuestionType = QuestionTypes.MultipleChoice
+            Q.QuestionType = QuestionTypes.MultiChoiceText
             Q.Visible = False
             A = New Answer
             A.BackendName = "Yes"
@@ -362,7 +362,7 @@ Partial Public Class GP12
                     Q = New Question
                     Q.BackendName = HorizontalOrVertical & " Specify " & j
                     Q.DisplayName = HorizontalOrVertical & " Specify " & j
-                    Q.QuestionType = QuestionTypes.Numeric
+                    Q.QuestionType = QuestionTypes.FreeNumeric
                     Q.Visible = False
                     Questions.Add(Q)
                 End If
@@ -382,7 +382,7 @@ Partial Public Class GP12
             Q = New Question
             Q.BackendName = "Flanker Spoke Angle"
             Q.DisplayName = "Flanker Spoke Angle"
-            Q.QuestionType = QuestionTypes.Numeric
+            Q.QuestionType = QuestionTypes.FreeNumeric
             Q.Visible = False
             Questions.Add(Q)
         End If
@@ -431,7 +431,7 @@ Partial Public Class GP12
                     BackEndArray(UBound(BackEndArray)) = Q.BackendName
                     'set value depends on the question type - answers and values.
                     Select Case Q.QuestionType
-                        Case QuestionTypes.Numeric
+                        Case QuestionTypes.FreeNumeric
                             ' Numeric values go to text here and come back through IsNumeric and
                             ' CSng, both of which use the current culture.
                             CurAnsArray(UBound(CurAnsArray)) = CStr(Q.CurrentFloatValue)
@@ -454,7 +454,7 @@ Partial Public Class GP12
                         If Not oGlass.Questions(BackEndArray(i)) Is Nothing Then
                             With oGlass.Questions(BackEndArray(i))
                                 Select Case .QuestionType
-                                    Case QuestionTypes.Numeric
+                                    Case QuestionTypes.FreeNumeric
                                         If IsNumeric(CurAnsArray(i)) Then .CurrentFloatValue = CSng(CurAnsArray(i))
                                     Case QuestionTypes.String
                                         .CurrentStringValue = CurAnsArray(i)
@@ -490,7 +490,7 @@ Partial Public Class GP12
         For Each Q As Question In oGlass.Questions
 
             Select Case Q.QuestionType
-                Case QuestionTypes.MultipleChoice, QuestionTypes.Standard
+                Case QuestionTypes.MultiChoiceText, QuestionTypes.Standard
                     'If no current answer exists look for the first visible one.
                     If Q.CurrentAnswer Is Nothing Then
                         'set to the first visible answer

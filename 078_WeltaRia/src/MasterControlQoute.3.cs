@@ -510,7 +510,7 @@ namespace WeltaRia
 
             switch (InputData.LineEditRequest)
             {
-                case ZALDETIA.CommonLibrary.LineEditRequestType.Edit:
+                case ZALDETIA.CommonLibrary.LineEditRequestType.EditLine:
                     if (tsbtnEditLine.Enabled)
                     {
                         performedSuccessfully = EditItem(oLIM, startTimeOpenConfigurator);
@@ -521,7 +521,7 @@ namespace WeltaRia
                     }
                     break;
 
-                case ZALDETIA.CommonLibrary.LineEditRequestType.Delete:
+                case ZALDETIA.CommonLibrary.LineEditRequestType.DeleteLine:
                     if (tsbtnDeleteLine.Enabled)
                     {
                         DeleteItem(oLIM);
@@ -544,7 +544,7 @@ namespace WeltaRia
 
                     break;
 
-                case ZALDETIA.CommonLibrary.LineEditRequestType.Copy:
+                case ZALDETIA.CommonLibrary.LineEditRequestType.CopyLine:
                     if (tsbtnCopyLine.Enabled || tsbtnCopyLineSplit.Enabled)
                     {
                         Guid guidNewCopy = Guid.Empty;
@@ -664,7 +664,7 @@ namespace WeltaRia
 
                     break;
 
-                case CommonLibrary.LineEditRequestType.EditCustomPrice:
+                case CommonLibrary.LineEditRequestType.EditCustomerCustomPricing:
                     // The SelectedLineItem check only gates this case. The line that is edited is
                     // the one found by InputData.LineItemID.
                     if (wpfLineItemControl.LineItemContainer.SelectedLineItem is not null)

@@ -391,7 +391,7 @@ namespace WeltaRia {
 		}
 
 		private double GetUOMSizeFromMeasurementType(ZALDETIA.CommonLibrary.ManufacturerMeasurementTypes SourceMeasurementType) {
-			if (SourceMeasurementType == ManufacturerMeasurementTypes.Inches) {
+			if (SourceMeasurementType == ManufacturerMeasurementTypes.ImperialInches) {
 				return 12;
 			}
 			return 304.8;

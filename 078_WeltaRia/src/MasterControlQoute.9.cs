@@ -536,7 +536,7 @@ namespace WeltaRia
         /// </summary>
         private void menuItem8_Click(object sender, System.EventArgs e)
         {
-            if(AppConfig.BackendType == CommonLibrary.ManufacturerMeasurementTypes.English)
+            if(AppConfig.BackendType == CommonLibrary.ManufacturerMeasurementTypes.Imperial)
             {
                 this.ScaledDrawing(false, 0.25);
             }
@@ -548,7 +548,7 @@ namespace WeltaRia
 
         private void menuItem9_Click(object sender, System.EventArgs e)
         {
-            if(AppConfig.BackendType == CommonLibrary.ManufacturerMeasurementTypes.English)
+            if(AppConfig.BackendType == CommonLibrary.ManufacturerMeasurementTypes.Imperial)
             {
                 this.ScaledDrawing( true, 0.25); // English
             }
@@ -563,7 +563,7 @@ namespace WeltaRia
         /// </summary>
         private void menu18Copy_Click(object sender, System.EventArgs e)
         {
-            if(AppConfig.BackendType == CommonLibrary.ManufacturerMeasurementTypes.English)
+            if(AppConfig.BackendType == CommonLibrary.ManufacturerMeasurementTypes.Imperial)
             {
                 this.ScaledDrawing( false, 0.125); // English
             }
@@ -575,7 +575,7 @@ namespace WeltaRia
 
         private void menu18Save_Click(object sender, System.EventArgs e)
         {
-            if(AppConfig.BackendType == CommonLibrary.ManufacturerMeasurementTypes.English)
+            if(AppConfig.BackendType == CommonLibrary.ManufacturerMeasurementTypes.Imperial)
             {
                 this.ScaledDrawing( true, 0.125); // English
             }

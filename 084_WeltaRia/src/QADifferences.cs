@@ -508,7 +508,7 @@ namespace WeltaRia
                         qAErrorType = PKTestingQAErrorTypes.AvailableAnswerAdded;
                         break;
                     case QADifferenceType.TooManyAvailableAnswersRemoved:
-                        qAErrorType = PKTestingQAErrorTypes.AvailableAnswerDeleted;
+                        qAErrorType = PKTestingQAErrorTypes.AvailableAnswerRemoved;
                         break;
                 }
 
@@ -535,9 +535,9 @@ namespace WeltaRia
                 {
                     qAErrorType = PKTestingQAErrorTypes.None;
                     if (!WasLocked && IsLocked)
-                        qAErrorType = PKTestingQAErrorTypes.QuestionLocked;
+                        qAErrorType = PKTestingQAErrorTypes.LockedAdded;
                     else if (WasLocked && !IsLocked)
-                        qAErrorType = PKTestingQAErrorTypes.QuestionUnlocked;
+                        qAErrorType = PKTestingQAErrorTypes.LockedRemoved;
 
                     if (qAErrorType != PKTestingQAErrorTypes.None)
                     {

@@ -2000,7 +2000,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
             {
                 // The numeric default is inserted as written in the database, without any culture
                 // formatting, so it must already be a valid VB literal.
-                case QuestionTypes.Numeric:
+                case QuestionTypes.FreeNumeric:
                     sb.AppendLine(m_sIndent + oQuestionVar.FullVariableName +
                         ".CurrentFloatValue = " + rule.Target.AnswerValue);
                     break;
@@ -2010,7 +2010,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
                         ".CurrentStringValue = " + StringInQuotes(rule.Target.AnswerValue));
                     break;
 
-                case QuestionTypes.MultipleChoice:
+                case QuestionTypes.MultiChoiceText:
 
                     // The app config flag is used only when the library object and its config
                     // exist. Otherwise the answer is applied with False.

@@ -104,13 +104,13 @@ Partial Public Class NonCS_WindowQuestionFiltering
                                 Dim CurrentQuestion As Question = QuestionGroup.Questions(ConditionParts(1))
                                 If CurrentQuestion IsNot Nothing Then
                                     Select Case CurrentQuestion.QuestionType
-                                        Case QuestionTypes.ComboBox, QuestionTypes.MultipleChoice
+                                        Case QuestionTypes.ComboBox, QuestionTypes.MultiChoiceText
                                             If ConditionParts(2) = SharedLibrary.QnAHelpers.GetCurrentAnswersName(CurrentQuestion, SharedLibrary.NameTypes.BackendName) Then
                                                 Passed = True
                                             Else
                                                 Exit For
                                             End If
-                                        Case QuestionTypes.Numeric
+                                        Case QuestionTypes.FreeNumeric
                                             ' The number is formatted with the current culture, so
                                             ' a condition written with "." may not match where the
                                             ' decimal separator is a comma.
@@ -175,9 +175,9 @@ Partial Public Class NonCS_WindowQuestionFiltering
                     Dim currentQuestion As Question = conditionPartQuestionSet.Questions(thisConditionPair.Item2)
                     If currentQuestion IsNot Nothing Then
                         Select Case currentQuestion.QuestionType
-                            Case QuestionTypes.ComboBox, QuestionTypes.MultipleChoice
+                            Case QuestionTypes.ComboBox, QuestionTypes.MultiChoiceText
                                 passed = (thisConditionPair.Item3 = currentQuestion.CurrentAnswerBackendName)
-                            Case QuestionTypes.Numeric
+                            Case QuestionTypes.FreeNumeric
                                 ' The "R" format with invariant culture gives a fixed text form
                                 ' whatever the locale. For example, 36.5 compares as "36.5" even
                                 ' where the decimal separator is a comma.

@@ -1836,7 +1836,7 @@ namespace ZALDETIA.PartsConfigurator
             }
             else if (m_iReturnCode == ConfiguratorReturnCode.UnknownPartMismatch && string.IsNullOrEmpty(Changes) && !string.IsNullOrEmpty(m_sReturnCodeSupplement))
             {
-                Changes = GenerateErrorXML(m_sReturnCodeSupplement, PKConversionErrorLevels.Failure, m_sReturnCodeSupplement);
+                Changes = GenerateErrorXML(m_sReturnCodeSupplement, PKConversionErrorLevels.FatalError, m_sReturnCodeSupplement);
             }
             return bRetVal;
         }
@@ -2166,7 +2166,7 @@ namespace ZALDETIA.PartsConfigurator
         public ZALDETIA.CommonLibrary.ManufacturerMeasurementTypes GetBackendMeasurementType()
         {
             // Parts always report English measurement.
-            return ManufacturerMeasurementTypes.English;
+            return ManufacturerMeasurementTypes.Imperial;
         }
 
 

@@ -1579,7 +1579,7 @@ Public Class NonCS_Pricing
                 fieldValue = ""
                 Select Case q.QuestionType
                     Case QuestionTypes.None
-                    Case QuestionTypes.MultipleChoice
+                    Case QuestionTypes.MultiChoiceText
                         If q.CurrentAnswer IsNot Nothing Then
                             If useBackendName Then
                                 fieldValue = q.CurrentAnswer.BackendName
@@ -1587,7 +1587,7 @@ Public Class NonCS_Pricing
                                 fieldValue = q.CurrentAnswer.DisplayName
                             End If
                         End If
-                    Case QuestionTypes.Numeric
+                    Case QuestionTypes.FreeNumeric
                         ' -1 is treated as unanswered.
                         If q.CurrentFloatValue <> -1 Then
                             If useBackendName Then

@@ -78,7 +78,7 @@ namespace ZALDETIA.LocalDataAccess {
 
                     String buildSQLSelect = "select * from Reports ";
                     // Each requested type appends a condition joined with AND, so asking for both
-                    // UD and the multiple-quote type produces contradictory conditions and no
+                    // SingleQuote and the multiple-quote type produces contradictory conditions and no
                     // rows. A null or empty list means no filter.
                     if (reportTypes != null && reportTypes.Count > 0) {
                         bool foundFirst = false;
@@ -91,7 +91,7 @@ namespace ZALDETIA.LocalDataAccess {
                                 buildSQLSelect += " AND ";
                             }
 
-                            if (reportType == ReportQuoteNum.UD) {
+                            if (reportType == ReportQuoteNum.SingleQuote) {
                                 // A null MultipleQuoteReport counts as a single-quote report.
                                 buildSQLSelect += " ((MultipleQuoteReport = 0) OR (MultipleQuoteReport is NULL)) ";
                             }
@@ -432,11 +432,11 @@ namespace ZALDETIA.LocalDataAccess {
         }
 
         /// <summary>
-        /// An unknown quote, or null columns, yields NotQueuedForAnything, Guid.Empty and 0.
+        /// An unknown quote, or null columns, yields None, Guid.Empty and 0.
         /// </summary>
         public ZALDETIA.CommonLibrary.QueueBackgroundProcess GetQuoteBackgroundProcess(System.Guid QuoteID, out Guid UserID, out int Dirty) {
             lock (m_oLockObject) {
-                ZALDETIA.CommonLibrary.QueueBackgroundProcess retVal = QueueBackgroundProcess.NotQueuedForAnything;
+                ZALDETIA.CommonLibrary.QueueBackgroundProcess retVal = QueueBackgroundProcess.None;
                 UserID = Guid.Empty;
                 Dirty = 0;
 

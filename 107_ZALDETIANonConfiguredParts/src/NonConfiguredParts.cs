@@ -1931,7 +1931,7 @@ namespace ZALDETIA.NonConfiguredParts
 
         public QuoteSpecialOrderApprovalChanges ForceQuoteSpecialOrderApproval
         {
-            get { return QuoteSpecialOrderApprovalChanges.UserChoice; }
+            get { return QuoteSpecialOrderApprovalChanges.NoChange; }
             set { }
         }//endof ForceQuoteSpecialOrderApproval
 
@@ -1954,7 +1954,7 @@ namespace ZALDETIA.NonConfiguredParts
 
         public ManufacturerMeasurementTypes GetBackendMeasurementType()
         {
-            return ManufacturerMeasurementTypes.Inches;
+            return ManufacturerMeasurementTypes.ImperialInches;
         }
         #region NomenclaturePKTest
 

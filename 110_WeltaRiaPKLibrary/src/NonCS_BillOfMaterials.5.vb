@@ -352,7 +352,7 @@ Partial Public Class NonCS_BillOfMaterials
             ' Only NUMERIC questions and answered COMBO questions produce a number. Other question
             ' types, and a COMBO with no answer, fall through to "".
             Select Case oQuestion.QuestionType
-                Case QuestionTypes.NUMERIC
+                Case QuestionTypes.FreeNumeric
                     Return oQuestion.CurrentFloatValue.ToString("R", System.Globalization.CultureInfo.InvariantCulture)
                 Case QuestionTypes.COMBO
                     If Not oQuestion.CurrentAnswer Is Nothing Then
@@ -660,7 +660,7 @@ Partial Public Class NonCS_BillOfMaterials
 
                 If Not IsNothing(oQuestion) Then
                     Select Case oQuestion.QuestionType
-                        Case QuestionTypes.NUMERIC
+                        Case QuestionTypes.FreeNumeric
                             Return oQuestion.CurrentFloatValue.ToString("R", System.Globalization.CultureInfo.InvariantCulture)
 
                         Case QuestionTypes.COMBO

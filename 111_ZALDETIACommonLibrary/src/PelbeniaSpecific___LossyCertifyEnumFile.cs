@@ -316,8 +316,7 @@ namespace ZALDETIA.CommonLibrary
 		Window,
 		GrilleApp,
 		GrillePattern,
-		PKLibrary,
-		MemberWindow = Window, AppLimitGrille = GrilleApp, AppLimitGrillePattern = GrillePattern
+		PKLibrary
 	}
 
 	public enum LineEditRequestType
@@ -333,17 +332,10 @@ namespace ZALDETIA.CommonLibrary
 		QuoteHeaderFieldChange,
 		GlobalPricingChange,
 		InsertLine,
-		NoRequest = None,
-		AddLine = NewLine,
 		CopyAndEditLine = 11,
-		GlobalPriceChange = GlobalPricingChange,
-		PricingPreferenceChange = ChangePricingPreferences,
-		QuoteHeaderFieldChanged = QuoteHeaderFieldChange,
 		// Named by 009 (Form1).
-		AddLineItem = NewLine, Copy = CopyLine, Delete = DeleteLine, ModifyLineItem = EditLine, Configure = 12, DeleteMove, GlobalChange, LineMasterLabourChange, ProductConfigurator,
+		Configure = 12, DeleteMove, GlobalChange, LineMasterLabourChange, ProductConfigurator,
 		// appended for 078 MasterControlQoute (h078b)
-		Edit = EditLine,
-		EditCustomPrice = EditCustomerCustomPricing,
 		ChangeLevel = 17,
 		EditQuoteHeader = 18,
 		RefreshLineItemMasters = 19,
@@ -527,9 +519,7 @@ namespace ZALDETIA.CommonLibrary
 		Active,
 		Expired,
 		FulFilled,
-		Paid = 4,
-		NotValidated = NotSet,
-		Valid = Active
+		Paid = 4
 	}
 
 	public enum LoadQuoteAction
@@ -590,19 +580,10 @@ namespace ZALDETIA.CommonLibrary
 		Cancel, Retry, MirrorConnectFailure, FailNoLogin, FailUpdateRequired, SuccessForceSync,
 		FailInvalidUsernameForActivation, FailAccountLocked, FailDuplicate, Register_Send_Email,
 		FailActivateUser, FailPasswordCreation, ProceedWithFailedServerLogin, FailDisjoint,
-		// Names the splash screen sets or reads for the states above (same values).
-		Pass = LoginPass, Success = LoginPass, Fail = LoginFail, FailInvalidLogin = LoginFail,
-		AlreadyLoggedInFail = AlreadyLoggedIn, LastLoginTooOldFail = LastLoginTooOld, ServerTimeOut = ServerTimeSyncIssue,
-		NeverLoggedInFail = NeverLoggedIn, ValidateClientInvalidClientFail = NoClients, ValidateClientRemoteServerFail = NetworkProblems,
-		ForceToLocal = ForcedLocalLogin, FailDid_Not_Pass_Version_Check = IncompatibleVersion,
-		FailDatabaseCorrupt = LocalDatabaseCorrupt, SERIALIZEDFILE_CORRUPTION = LocalDatabaseCorrupt, UserExit = Cancel,
-		// Names the main program reads for the states above (same values); the last is its own state.
-		LocalLogin = LoginPass, NotLoggedIn = None, FailureSilentMode = FailNoLogin, BackgroundAutoLoadRemote = Cancel,
-		BackgroundAutoLoadLocal = Retry, MultipleSessionsNotAllowed = AlreadyLoggedIn, VersionIsIncompatible = IncompatibleVersion,
-		SDFCorrupted = LocalDatabaseCorrupt, NotAuthenticated = FailInvalidLogin,
+		// The main program's own state.
 		concurentSessionNoBackgroundSync = FailDisjoint + 1,
-		// Named by 009 (WeltaRia.ClientApplication).
-		LoggedIn = LoginPass
+		// The login's business logic when the user cancels its progress: not the login cancelled for the autoloader (Cancel).
+		UserExit
 	}
 
 	public enum MOTDSupportedApplications
@@ -631,17 +612,12 @@ namespace ZALDETIA.CommonLibrary
 		LinealMeters,
 		LinearlFeet,
 		Hours,
-		Decimal_MM = Metric,
-		Domestic = Imperial,
 	    // Members the business logic names (appended).
 	    Unknown = 107,
 	    // Members the business logic names (appended).
 	    DecimalFeet = 108,
 	    DecimalInches = 109,
 	    FractionalInches = 110,
-	    // appended for 078 MasterControlQoute (h078b)
-	    English = Imperial,
-	    Inches = ImperialInches,
 		// Members the PK libraries name (appended).
 		Decimal = 111,
 	    // Members the PK libraries name (appended).
@@ -664,12 +640,7 @@ namespace ZALDETIA.CommonLibrary
 		Exact = 149,
 		// Named by the configurator's screens (132).
 		Inch = 150,
-		// Named by the older DEC controls (243).
-		INCH_DECIMAL = ImperialInches,
-		// 059's ConfiguratorEDI names the inch measure of an order.
-		SAE = Imperial,
-		// Named by the room configurator (193): millimetres are the metric measure.
-		Millimetre = Metric,
+		// Named by the room configurator (193).
 		Double = 151,
 		// Named by 132's steps configurator (appended).
 		One_Inch_Nominal = 152
@@ -681,21 +652,8 @@ namespace ZALDETIA.CommonLibrary
 		Sixteen,
 		ThirtyTwo,
 		SixtyFour,
-		Eighth = Eight,
-		Sixteenth = Sixteen,
-		ThIrtySecond = ThirtyTwo,
-		SixtyFourth = SixtyFour,
-		// Named by 225 (the manual line form).
-		Thirtysecond = ThirtyTwo,
-		Sixtyfourth = SixtyFour,
-		// Named by the older DEC controls (243).
-		_64 = SixtyFour,
 		// Named by the configurator's screens (132).
-		In16ths = Sixteen,
-		Sixty4ths = SixtyFour,
-		ThirtySecondsOver = 4,
-		// Named by 132's steps configurator (appended).
-		Hexadecimal = Sixteen
+		ThirtySecondsOver = 4
 	}
 
 	public enum MessageEncodingType
@@ -748,11 +706,7 @@ namespace ZALDETIA.CommonLibrary
 		Success,
 		Fail_NoResult,
 		Fail_Ambiguous,
-		Fail_OtherErrors,
-		HasData = Success,
-		MissingData = Fail_NoResult,
-		Ambiguous = Fail_Ambiguous,
-		Unresolved = Fail_OtherErrors
+		Fail_OtherErrors
 	}
 
 	public enum NFRCFields
@@ -889,172 +843,7 @@ namespace ZALDETIA.CommonLibrary
 		NFRCDefaultLabelsID,
 		NoNFRCField,
 		RowID,
-		Spacer,
-		CPDIACodeID = CPDIACode,
-		CPDManufacturerIdentifierID = CPDManufacturerIdentifier,
-		DoorCoreFillID = DoorCoreFill,
-		DoorDescriptionID = DoorDescription,
-		DoorPanelMaterialID = DoorPanelMaterial,
-		DoorSkinMaterialID = DoorSkinMaterial,
-		DoorSubstructureID = DoorSubstructure,
-		EmissivitySurface10Dec = EmissivitySurface10,
-		EmissivitySurface11Dec = EmissivitySurface11,
-		EmissivitySurface12Dec = EmissivitySurface12,
-		EmissivitySurface13Dec = EmissivitySurface13,
-		EmissivitySurface14Dec = EmissivitySurface14,
-		EmissivitySurface15Dec = EmissivitySurface15,
-		EmissivitySurface16Dec = EmissivitySurface16,
-		EmissivitySurface1Dec = EmissivitySurface1,
-		EmissivitySurface2Dec = EmissivitySurface2,
-		EmissivitySurface3Dec = EmissivitySurface3,
-		EmissivitySurface4Dec = EmissivitySurface4,
-		EmissivitySurface5Dec = EmissivitySurface5,
-		EmissivitySurface6Dec = EmissivitySurface6,
-		EmissivitySurface7Dec = EmissivitySurface7,
-		EmissivitySurface8Dec = EmissivitySurface8,
-		EmissivitySurface9Dec = EmissivitySurface9,
-		ExtraCode10ID = ExtraCode10,
-		ExtraCode11ID = ExtraCode11,
-		ExtraCode12ID = ExtraCode12,
-		ExtraCode1ID = ExtraCode1,
-		ExtraCode2ID = ExtraCode2,
-		ExtraCode3ID = ExtraCode3,
-		ExtraCode4ID = ExtraCode4,
-		ExtraCode5ID = ExtraCode5,
-		ExtraCode6ID = ExtraCode6,
-		ExtraCode7ID = ExtraCode7,
-		ExtraCode8ID = ExtraCode8,
-		ExtraCode9ID = ExtraCode9,
-		FrameAbsorptanceDec = FrameAbsorptance,
-		FrameCodeID = FrameCode,
-		FrameEmissivityDec = FrameEmissivity,
-		GapFill1ID = GapFill1,
-		GapFill2ID = GapFill2,
-		GapFill3ID = GapFill3,
-		GapFill4ID = GapFill4,
-		GapFill5ID = GapFill5,
-		GapFill6ID = GapFill6,
-		GapFill7ID = GapFill7,
-		GapFillPct1ID = GapFillPct1,
-		GapFillPct2ID = GapFillPct2,
-		GapFillPct3ID = GapFillPct3,
-		GapFillPct4ID = GapFillPct4,
-		GapFillPct5ID = GapFillPct5,
-		GapFillPct6ID = GapFillPct6,
-		GapFillPct7ID = GapFillPct7,
-		GapWidth1Dec = GapWidth1,
-		GapWidth2Dec = GapWidth2,
-		GapWidth3Dec = GapWidth3,
-		GapWidth4Dec = GapWidth4,
-		GapWidth5Dec = GapWidth5,
-		GapWidth6Dec = GapWidth6,
-		GapWidth7Dec = GapWidth7,
-		GridCodeID = GridCode,
-		GridSizeDec = GridSize,
-		PaneThickness1Dec = PaneThickness1,
-		PaneThickness2Dec = PaneThickness2,
-		PaneThickness3Dec = PaneThickness3,
-		PaneThickness4Dec = PaneThickness4,
-		PaneThickness5Dec = PaneThickness5,
-		PaneThickness6Dec = PaneThickness6,
-		PaneThickness7Dec = PaneThickness7,
-		PaneThickness8Dec = PaneThickness8,
-		SashCodeID = SashCode,
-		SpacerCodeID = SpacerCode,
-		TintCodeID = TintCode,
-		dEmissivitySurface1 = EmissivitySurface1,
-		dEmissivitySurface10 = EmissivitySurface10,
-		dEmissivitySurface11 = EmissivitySurface11,
-		dEmissivitySurface12 = EmissivitySurface12,
-		dEmissivitySurface13 = EmissivitySurface13,
-		dEmissivitySurface14 = EmissivitySurface14,
-		dEmissivitySurface15 = EmissivitySurface15,
-		dEmissivitySurface16 = EmissivitySurface16,
-		dEmissivitySurface2 = EmissivitySurface2,
-		dEmissivitySurface3 = EmissivitySurface3,
-		dEmissivitySurface4 = EmissivitySurface4,
-		dEmissivitySurface5 = EmissivitySurface5,
-		dEmissivitySurface6 = EmissivitySurface6,
-		dEmissivitySurface7 = EmissivitySurface7,
-		dEmissivitySurface8 = EmissivitySurface8,
-		dEmissivitySurface9 = EmissivitySurface9,
-		dFrameAbsorptance = FrameAbsorptance,
-		dFrameEmissivity = FrameEmissivity,
-		dGapWidth1 = GapWidth1,
-		dGapWidth2 = GapWidth2,
-		dGapWidth3 = GapWidth3,
-		dGapWidth4 = GapWidth4,
-		dGapWidth5 = GapWidth5,
-		dGapWidth6 = GapWidth6,
-		dGapWidth7 = GapWidth7,
-		dGridSize = GridSize,
-		dPaneThickness1 = PaneThickness1,
-		dPaneThickness2 = PaneThickness2,
-		dPaneThickness3 = PaneThickness3,
-		dPaneThickness4 = PaneThickness4,
-		dPaneThickness5 = PaneThickness5,
-		dPaneThickness6 = PaneThickness6,
-		dPaneThickness7 = PaneThickness7,
-		dPaneThickness8 = PaneThickness8,
-		iGRPID = GRPID,
-		iPane1 = Pane1,
-		iPane2 = Pane2,
-		iPane3 = Pane3,
-		iPane4 = Pane4,
-		iPane5 = Pane5,
-		iPane6 = Pane6,
-		iPane7 = Pane7,
-		iPane8 = Pane8,
-		ibCPDIACode = CPDIACode,
-		ibCPDManufacturerIdentifier = CPDManufacturerIdentifier,
-		ibDoorCoreFill = DoorCoreFill,
-		ibDoorDescription = DoorDescription,
-		ibDoorPanelMaterial = DoorPanelMaterial,
-		ibDoorSkinMaterial = DoorSkinMaterial,
-		ibDoorSubstructure = DoorSubstructure,
-		ibExtraCode1 = ExtraCode1,
-		ibExtraCode10 = ExtraCode10,
-		ibExtraCode11 = ExtraCode11,
-		ibExtraCode12 = ExtraCode12,
-		ibExtraCode2 = ExtraCode2,
-		ibExtraCode3 = ExtraCode3,
-		ibExtraCode4 = ExtraCode4,
-		ibExtraCode5 = ExtraCode5,
-		ibExtraCode6 = ExtraCode6,
-		ibExtraCode7 = ExtraCode7,
-		ibExtraCode8 = ExtraCode8,
-		ibExtraCode9 = ExtraCode9,
-		ibFrameCode = FrameCode,
-		ibGapFill1 = GapFill1,
-		ibGapFill2 = GapFill2,
-		ibGapFill3 = GapFill3,
-		ibGapFill4 = GapFill4,
-		ibGapFill5 = GapFill5,
-		ibGapFill6 = GapFill6,
-		ibGapFill7 = GapFill7,
-		ibGapFillPct1 = GapFillPct1,
-		ibGapFillPct2 = GapFillPct2,
-		ibGapFillPct3 = GapFillPct3,
-		ibGapFillPct4 = GapFillPct4,
-		ibGapFillPct5 = GapFillPct5,
-		ibGapFillPct6 = GapFillPct6,
-		ibGapFillPct7 = GapFillPct7,
-		ibGridCode = GridCode,
-		ibSashCode = SashCode,
-		ibSpacerCode = SpacerCode,
-		ibTintCode = TintCode,
-		sCPDNumber = CPDNumber,
-		sCPDProductLine = CPDProductLine,
-		sManufacturerProductCode = ManufacturerProductCode,
-		sbCPDProductIndex = CPDProductIndex,
-		sbCPDProductLineNumber = CPDProductLineNumber,
-		sbCPDProductNumber = CPDProductNumber,
-		[IsValueType] OutputUfactorDec = UFactor,
-		[IsValueType] OutputSHGCDec = SHGC,
-		[IsValueType] OutputVTDec = VT,
-		[IsValueType] OutputCR = CR,
-		[SqlDistinctInvalid] OutputExtraFields = ExtraFields,
-		CPDManufacturerID = CPDManufacturerIdentifier
+		Spacer
 	}
 
 	public enum NewQuoteRecordSortingEnum
@@ -1147,7 +936,7 @@ namespace ZALDETIA.CommonLibrary
 		All,
 		ErrorsOnly,
 		// Named by 009 (Form1).
-		DoNotDisplay = NoUI, Automatic = 3, DisplayWithSuccess, Save
+		Automatic = 3, DisplayWithSuccess, Save
 	}
 
 	/// <summary>
@@ -1241,9 +1030,6 @@ namespace ZALDETIA.CommonLibrary
 		MRUPreLoad = 0x10,
 		MRUEviction = 0x20,
 		ClassAddedToCache = 0x40,
-		Assembly = AssemblyLoading,
-		MRU = MRUPreLoad,
-		MRULoading = MRUPreLoad,
 		// Named by 059's window and door configurator: the cache's counts once it is built.
 		MRUContents = 0x80
 	}
@@ -1263,9 +1049,7 @@ namespace ZALDETIA.CommonLibrary
 		/// </summary>
 		FatalError,
 		// Named by 269 (PK testing: the PK conversion message levels it counts and reports).
-		MinorNote, FullLog, Medium,
-		// Named by the parts configurator (099): the line's part is gone and the update can't go on.
-		Failure = FatalError
+		MinorNote, FullLog, Medium
 	}
 
 	public enum PKDLLTypes
@@ -1285,54 +1069,16 @@ namespace ZALDETIA.CommonLibrary
 		Database,
 		AttributeDB,
 		LocalDLL,
-		AWindow = Window,
-		PKDLLWindow = Window,
-		AWindowset = Windowset,
-		PKDLLWindowset = Windowset,
-		WindowSet = Windowset,
-		AGrilleApp = GrilleApp,
-		Grille = GrilleApp,
-		PKDLLType_GrilleApp = GrilleApp,
-		AGrillePattern = GrillePattern,
-		PKDLLType_GrillePattern = GrillePattern,
-		ParametricAssembly = Parametric,
-		Windowgroup = WindowGroup,
-		AMullWindowGroup = Wrap,
-		Wrapping = Wrap,
-		AVSAPKLibrary = PKLibrary,
-		PKLIBRARY = PKLibrary,
-		RaptorDB = AttributeDB,
-		LocalDB,
 		GenericAPIDLL_PSWindows,
-		GridPattern = GrillePattern,
-		GridApplication = GrilleApp,
-		GrillEngine = GrilleEngine,
-		WindowDLL = Window,
-		Windows = Window,
-		WindowsetDLL = Windowset,
-		Windowsets = Windowset,
-		WindowGroupDLL = WindowGroup,
-		GrilleAppDLL = GrilleApp,
-		GrillePatternDLL = GrillePattern,
-		ParametricDLL = Parametric,
-		Parametrics = Parametric,
-		WrappingDLL = Wrap,
-		CommonDLL = Common,
-		GrilleEngineDLL = GrilleEngine,
-		PKLibraryDLL = PKLibrary,
-		LibraryDLL = Library,
-		CommonClass = Common,
-		// Named by 059's LoadTestHarnessPKDLLInfo (the PK folder's subfolders: w, ws, common, ga, gp, p, ge, library PK*.dll, windowgroup, wrap).
-		PPlusApplication = Window, PKProductConfiguration = Windowset, PKCommon = Common, PKGrilleApplication = GrilleApp,
-		PKGrilleProcedure = GrillePattern, PKProcedure = Parametric, PProcedureApplicationObject = GrilleEngine,
-		PPlusApplicationObject = Library, PKWindowgroupApplication = WindowGroup, PKWrapApplication = Wrap,
 		// Named by 059's window and door configurator (appended).
 		Glass = 16,
 		MRU = 17,
 		MRUMapping = 18,
 		MuntinGrid = 19,
 		Spacer = 20,
-		Tube = 21
+		Tube = 21,
+		// The warm start's brand local database (059's WarmStartFindPKFile): not a local DLL.
+		LocalDB = 22
 	}
 
 	/// <summary>
@@ -1480,10 +1226,7 @@ namespace ZALDETIA.CommonLibrary
 		AnswerAdded,
 		AnswerDeleted,
 		QuestionHidden,
-		QuestionReset,
-		AvailableAnswerDeleted = AvailableAnswerRemoved,
-		QuestionLocked = LockedAdded,
-		QuestionUnlocked = LockedRemoved
+		QuestionReset
 	}
 
 	public enum PKTypes
@@ -1501,11 +1244,8 @@ namespace ZALDETIA.CommonLibrary
 		Standard = 4,
 		Manufacturer = 5,
 		UnSupported = 6,
-		InternalTest = InternalTesting,
-		// Named by 152's helpers (ZALDETIA.HelperClasses).
-		TestPK = 7,
 		// Named by 009 (WeltaRia.ClientApplication).
-		Release = 17, Test = TestPK,
+		Release = 17,
 		// Named by 019 (PK management: how a PK without a type is listed).
 		Web = 18
 	}
@@ -1518,8 +1258,6 @@ namespace ZALDETIA.CommonLibrary
 		None = 0,
 		Resell = 1,
 		CutLength = 2,
-		UnitOfMeasure = Resell,
-		Unknown = None,
 		// Members the configurator's screens name (appended).
 		List = 3,
 		Quote = 4
@@ -1569,8 +1307,6 @@ namespace ZALDETIA.CommonLibrary
 		CustomLogicSkip,
 		NoUpatesNeeded,
 		SpecialUnitSubmitted = 8,
-		VendorLine = DealerVendorLine,
-		UpToDateLine = NoUpatesNeeded,
 		// Named by 152's helpers (ZALDETIA.HelperClasses).
 		CustomSkipUpdateMessageGiven = 9
 	}
@@ -1719,13 +1455,9 @@ namespace ZALDETIA.CommonLibrary
 	{
 		None,
 		Order,
-		NotQueuedForAnything = None,
-		Nothing = None,
-		NoAction = None,
-		OrderQuote = Order,
 		ConvertToOrder = 2,
 		// Named by 009 (Form1).
-		NONE = None, ORDER_QUOTE = OrderQuote, OrderInBackground = 3
+		OrderInBackground = 3
 	}
 
 	public enum QueueSaveType
@@ -1915,9 +1647,7 @@ namespace ZALDETIA.CommonLibrary
 		None,
 		New,
 		Update,
-		Delete,
-		Add = New,
-		Edit = Update,
+		Delete
 	}
 
 	public enum QuoteSaveContext
@@ -1945,12 +1675,7 @@ namespace ZALDETIA.CommonLibrary
 		NoChange,
 		Yes,
 		No,
-		// Named by the line configurators (021, 138).
-		None = NoChange, NoChanges = NoChange,
-		// Named by 107 (the user decides: no forced change).
-		UserChoice = NoChange,
 		// Named by 059's window and door configurator (appended).
-		Unchanged = NoChange,
 		Undefined = 3
 	}
 
@@ -2082,7 +1807,6 @@ namespace ZALDETIA.CommonLibrary
 		/// </summary>
 		RequireReleaseAllScreensSecurity = 0x02,
 		Never = 0x04,
-		SecurityRequiredForReleaseAllScreens = RequireReleaseAllScreensSecurity,
 	}
 
 	public enum ReminderTypes
@@ -2188,20 +1912,13 @@ namespace ZALDETIA.CommonLibrary
 		Save = 4,
 		CleanQuote = 8,
 		// Named by 009 (Form1).
-		CertifyQuote = Certify, AfterSave = 16
+		AfterSave = 16
 	}
 
 	public enum ReportQuoteNum
 	{
 		SingleQuote,
 		MultiQuote,
-		// Named by 106 (its single-quote report filter), 174 (SelectReport's current and all quotes) and 009 (Form1).
-		UD = SingleQuote,
-		OneQuote = SingleQuote,
-		MultipleQuotes = MultiQuote,
-		CURRENT_QUOTE = SingleQuote,
-		ALL_QUOTES = MultiQuote,
-		Single = SingleQuote,
 		// Named by 062 (SchedulerActiveReport: a scheduler report picks its quotes by its own logic).
 		ByLogic = 5
 	}

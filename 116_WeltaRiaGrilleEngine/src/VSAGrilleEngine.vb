@@ -73,7 +73,7 @@ Public Class VSAGrilleEngine
                         questionnames(ntemp) = q.BackendName
                         answeredbys(ntemp) = q.AnsweredBy
                         Select Case q.QuestionType
-                            Case QuestionTypes.Numeric
+                            Case QuestionTypes.FreeNumeric
                                 ' Option Strict Off turns the numeric answer into text here and
                                 ' back again at the restore. Choice questions keep only the
                                 ' answer's BackendName, or an empty string when unanswered.
@@ -100,7 +100,7 @@ Public Class VSAGrilleEngine
                         ' Questions that the new app lacks are dropped.
                         If (Not (ganew.Questions(questionnames(i))) Is Nothing) Then
                             Select Case ganew.Questions(questionnames(i)).QuestionType
-                                Case QuestionTypes.Numeric
+                                Case QuestionTypes.FreeNumeric
                                     ganew.Questions(questionnames(i)).CurrentFloatValue = questionanswers(i)
                                 Case QuestionTypes.FreeFormText
                                     ganew.Questions(questionnames(i)).CurrentStringValue = questionanswers(i)

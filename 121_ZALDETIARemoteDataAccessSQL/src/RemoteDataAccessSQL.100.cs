@@ -608,7 +608,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 {
                     foreach (var quoteHeader in QuotePrintHeaders)
                     {
-                        if (quoteHeader.Action == QuotePrintHeaderAction.Add || quoteHeader.Action == QuotePrintHeaderAction.Edit)
+                        if (quoteHeader.Action == QuotePrintHeaderAction.New || quoteHeader.Action == QuotePrintHeaderAction.Update)
                         {
                             // The saving user's own link is removed first so the per-user
                             // procedure below recreates it with the current default flag.

@@ -98,7 +98,7 @@ namespace ZALDETIA.RemoteDataAccessSQL {
                         pkTypes.Add(Convert.ToInt32(PKTypes.Internal));
                     }
                     if (bHasInternalTestPKAccess) {
-                        pkTypes.Add(Convert.ToInt32(PKTypes.InternalTest));
+                        pkTypes.Add(Convert.ToInt32(PKTypes.InternalTesting));
                     }
                     // DoNotAutoDownloadServerPK overrides both manufacturer status and
                     // AlwaysAutoDownloadServerPK. If both security flags are set, manufacturer PKs

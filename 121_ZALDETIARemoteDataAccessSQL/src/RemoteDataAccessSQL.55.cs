@@ -324,9 +324,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
             }
 
             // New with SCC and TD3
-            if (oIM.PartUnitOfMeasureSource == PartUnitOfMeasureSource.Unknown)
+            if (oIM.PartUnitOfMeasureSource == PartUnitOfMeasureSource.None)
             {
-                // Unknown is stored as NULL, so a stored value is never the Unknown member.
+                // None is stored as NULL, so a stored value is never the None member.
                 cmd.Parameters.Add("@PartUnitOfMeasureSource", SqlDbType.TinyInt).Value = DBNull.Value;
             }
             else

@@ -370,7 +370,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
 			                ZALDETIA.CommonLibrary.ReleaseScreensOption releaseScreensOption = r["ReleaseScreensOption"] == System.DBNull.Value ? ZALDETIA.CommonLibrary.ReleaseScreensOption.Never : (ZALDETIA.CommonLibrary.ReleaseScreensOption)Convert.ToInt32(r["ReleaseScreensOption"]);
 
-			                element.RequireReleaseAllScreensSecurity = (((int)releaseScreensOption & (int)ZALDETIA.CommonLibrary.ReleaseScreensOption.SecurityRequiredForReleaseAllScreens) == (int)ZALDETIA.CommonLibrary.ReleaseScreensOption.SecurityRequiredForReleaseAllScreens);
+			                element.RequireReleaseAllScreensSecurity = (((int)releaseScreensOption & (int)ZALDETIA.CommonLibrary.ReleaseScreensOption.RequireReleaseAllScreensSecurity) == (int)ZALDETIA.CommonLibrary.ReleaseScreensOption.RequireReleaseAllScreensSecurity);
 
 			                if (r["PlanShipDate"] == System.DBNull.Value)
 			                {

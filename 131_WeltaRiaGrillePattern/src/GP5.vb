@@ -208,7 +208,7 @@ Partial Public Class GP5
                 ' When all daylight openings are the same, every pane is overwritten, even locked
                 ' ones.
                 q.CurrentAnswer = q.Answers(changedquestion.CurrentAnswer.BackendName)
-              Case QuestionTypes.Numeric
+              Case QuestionTypes.FreeNumeric
                 q.CurrentFloatValue = changedquestion.CurrentFloatValue
               Case QuestionTypes.Text
                 q.CurrentStringValue = changedquestion.CurrentStringValue

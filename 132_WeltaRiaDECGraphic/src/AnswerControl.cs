@@ -575,7 +575,7 @@ namespace WeltaRia.DECGraphic
                         }
                         break;
 
-                    case QuestionTypes.Numeric:
+                    case QuestionTypes.FreeNumeric:
                         // The text box is enabled only when not locked. The combo box is hidden.
                         ResetControls(false, false, !m_oAnswerControlData.SelectedDimension.Locked, true);
                         // Both -666.666f and -1 show an empty box for a window dimension. The
@@ -788,7 +788,7 @@ namespace WeltaRia.DECGraphic
                             break;
                         }
 
-                    case QuestionTypes.Numeric:
+                    case QuestionTypes.FreeNumeric:
                         textBoxAnswer.Visible = true;
                         comboBoxAnswer.Visible = false;
 
@@ -909,7 +909,7 @@ namespace WeltaRia.DECGraphic
                             break;
                         }
 
-                    case QuestionTypes.Numeric:
+                    case QuestionTypes.FreeNumeric:
                         textBoxAnswer.Visible = true;
                         comboBoxAnswer.Visible = false;
 
@@ -997,7 +997,7 @@ namespace WeltaRia.DECGraphic
                             break;
                         }
 
-                    case QuestionTypes.Numeric:
+                    case QuestionTypes.FreeNumeric:
                         {
                             comboBoxAnswer.Visible = false;
                             textBoxAnswer.Visible = true;
@@ -1546,7 +1546,7 @@ namespace WeltaRia.DECGraphic
             start = System.DateTime.Now;
             end = System.DateTime.Now;
 
-            if ((m_oAnswerControlData != null) && (m_oAnswerControlData.SelectedQuestion != null) && (m_oAnswerControlData.SelectedQuestion.QuestionType == QuestionTypes.Numeric))
+            if ((m_oAnswerControlData != null) && (m_oAnswerControlData.SelectedQuestion != null) && (m_oAnswerControlData.SelectedQuestion.QuestionType == QuestionTypes.FreeNumeric))
             {
                 try
                 {
@@ -1742,7 +1742,7 @@ namespace WeltaRia.DECGraphic
                         //overrides the frame set cheats above when the tip-2-tip values change.
                         foreach (Dimension oDim in ChangedToDims)
                         {
-                            if (Dim.QuestionType == QuestionTypes.Numeric)
+                            if (Dim.QuestionType == QuestionTypes.FreeNumeric)
                                 WindowSet.TrackDimensionChange(oDim, oDim.Value, AnsweredBy.User);
                             else
                                 WindowSet.TrackDimensionChange(oDim, oDim.CurrentAnswer, AnsweredBy.User);
@@ -1843,7 +1843,7 @@ namespace WeltaRia.DECGraphic
 
             switch (m_oAnswerControlData.SelectedDimension.QuestionType)
             {
-                case QuestionTypes.Numeric:
+                case QuestionTypes.FreeNumeric:
                     {
                         string UserEntry = textBoxAnswer.Text;
 
@@ -2403,7 +2403,7 @@ namespace WeltaRia.DECGraphic
                     // here.
                     if ((m_oAnswerControlData != null) && (m_oAnswerControlData.SelectedQuestion != null))
                     {
-                        if (m_oAnswerControlData.SelectedQuestion.QuestionType == QuestionTypes.Numeric || m_oAnswerControlData.SelectedQuestion.QuestionType == QuestionTypes.FreeEntry)
+                        if (m_oAnswerControlData.SelectedQuestion.QuestionType == QuestionTypes.FreeNumeric || m_oAnswerControlData.SelectedQuestion.QuestionType == QuestionTypes.FreeEntry)
                         {
                             this.ProcessQuestionChangeFreeEntry();
                         }

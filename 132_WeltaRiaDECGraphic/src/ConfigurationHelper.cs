@@ -370,7 +370,7 @@ namespace WeltaRia.DECGraphic
 
                                     switch (newQuestion.QuestionType)
                                     {
-                                        case QuestionTypes.MultipleChoice:
+                                        case QuestionTypes.MultiChoiceText:
                                         case QuestionTypes.Picture:
                                             newAnswer = newQuestion.Answers[nv.Value];
                                             break;
@@ -486,7 +486,7 @@ namespace WeltaRia.DECGraphic
                     {
                         switch (question.QuestionType)
                         {
-                            case QuestionTypes.MultipleChoice:
+                            case QuestionTypes.MultiChoiceText:
                             case QuestionTypes.Picture:
                                 destinationQuestion.SetCurrentAnswerAndAnsweredBy(destinationQuestion.Answers[question.CurrentAnswerBackendName], question.AnsweredBy);
                                 break;

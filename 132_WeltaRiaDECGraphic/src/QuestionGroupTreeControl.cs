@@ -454,7 +454,7 @@ namespace WeltaRia.DECGraphic
             // selected. Other question types get no row.
             switch (oD.QuestionType)
             {
-                case QuestionTypes.Select:
+                case QuestionTypes.MultiChoiceNumeric:
                     sValue = m_oHelperFunctions.ConvertForDisplay(((oD.CurrentAnswer != null) ?
                             oD.CurrentAnswer.DisplayName : sMixedAnswerLabel), oD);
                     break;
@@ -619,7 +619,7 @@ namespace WeltaRia.DECGraphic
             string sValue = string.Empty;
             switch (oD.QuestionType)
             {
-                case QuestionTypes.Select:
+                case QuestionTypes.MultiChoiceNumeric:
                     sValue = m_oHelperFunctions.ConvertForDisplay((oD.CurrentAnswer != null ?
                         oD.CurrentAnswer.DisplayName : ""), oD);
                     break;
@@ -672,7 +672,7 @@ namespace WeltaRia.DECGraphic
             string sValue = string.Empty;
             switch (oD.QuestionType)
             {
-                case QuestionTypes.Select:
+                case QuestionTypes.MultiChoiceNumeric:
                     sValue = m_oHelperFunctions.ConvertForDisplay((oD.CurrentAnswer != null ?
                         oD.CurrentAnswer.DisplayName : ""), oD);
                     break;
@@ -952,7 +952,7 @@ namespace WeltaRia.DECGraphic
                     string sValue;
                     switch (oQ.QuestionType)
                     {
-                        case QuestionTypes.Select:
+                        case QuestionTypes.MultiChoiceNumeric:
                             if (oQ.CurrentAnswer == null)
                             {
                                 if (Common)

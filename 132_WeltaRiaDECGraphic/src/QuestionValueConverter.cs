@@ -23,7 +23,7 @@ namespace WeltaRia.DECGraphic
         {
             // Backend and display types are both English here. Use the other constructor when the
             // units differ.
-            m_displayParams = new NumericDisplayParameters(ManufacturerMeasurementTypes.English, ManufacturerMeasurementTypes.English, 0);
+            m_displayParams = new NumericDisplayParameters(ManufacturerMeasurementTypes.Imperial, ManufacturerMeasurementTypes.Imperial, 0);
         }
 
         public QuestionValueConverter(NumericDisplayParameters DisplayParameters)

@@ -554,7 +554,7 @@ namespace WeltaRia.DECGraphic
                     AddFormBusinessLogic.PerformChangeUnitStackingStart(this.WindowGroup, _selectedWindowsetIndex, ProductSelectionWindowset, firstWindowSet, oldWindowSet, out mullForSelection,
                                                                             out beforeStackingRulesDisplayedParameters);
                     #region DIALOG - Stacking Rules
-                    StackingRules sr = new StackingRules(ProductSelectionWindowset, mullForSelection, this.Configuration.ConfiguratorAppConfig, new WeltaRia.BusinessLogic.NumericDisplayParameters(Configuration.DisplayMeasurementType, this.NumericDisplayParameters.BackendMeasurementType, CommonFunctions.GetTolerance(ZALDETIA.CommonLibrary.MeasurementTypesFractionTolerance.In16ths))
+                    StackingRules sr = new StackingRules(ProductSelectionWindowset, mullForSelection, this.Configuration.ConfiguratorAppConfig, new WeltaRia.BusinessLogic.NumericDisplayParameters(Configuration.DisplayMeasurementType, this.NumericDisplayParameters.BackendMeasurementType, CommonFunctions.GetTolerance(ZALDETIA.CommonLibrary.MeasurementTypesFractionTolerance.Sixteen))
                                                             , beforeStackingRulesDisplayedParameters);
                     // When the rules dialog is not shown, its DialogResult is left at its default.
                     // That default is not Cancel, so the stacking still goes ahead using the

@@ -67,7 +67,7 @@ namespace WeltaRia.DECGraphic
                 BeforeStackingRulesDisplayedParameters oBeforeStackingRulesDisplayedParameters = null;
                 AddFormBusinessLogic.PerformStackingSetup(this.WindowGroup, chosenWindowSet, CurrentProductTree.LowerWindowset, out oNearMull, out oBeforeStackingRulesDisplayedParameters);
 
-                WeltaRia.UI.StackingRules oForm = new WeltaRia.UI.StackingRules(chosenWindowSet, oNearMull, Configuration.ConfiguratorAppConfig, new BusinessLogic.NumericDisplayParameters(this.Configuration.DisplayMeasurementType, this.NumericDisplayParameters.BackendMeasurementType, CommonFunctions.GetTolerance(ZALDETIA.CommonLibrary.MeasurementTypesFractionTolerance.Sixty4ths)), oBeforeStackingRulesDisplayedParameters);
+                WeltaRia.UI.StackingRules oForm = new WeltaRia.UI.StackingRules(chosenWindowSet, oNearMull, Configuration.ConfiguratorAppConfig, new BusinessLogic.NumericDisplayParameters(this.Configuration.DisplayMeasurementType, this.NumericDisplayParameters.BackendMeasurementType, CommonFunctions.GetTolerance(ZALDETIA.CommonLibrary.MeasurementTypesFractionTolerance.SixtyFour)), oBeforeStackingRulesDisplayedParameters);
                 oForm.Icon = this.Configuration.FormIcon;
 
                 //Show the form only when not hidden and when there is a choice that needs to be made

@@ -528,7 +528,7 @@ namespace WeltaRia.DECGraphic
             {
                 if (oDimension.Visible && !oDimension.Locked)
                 {
-                    if (oDimension.QuestionType == QuestionTypes.Numeric && oDimension.Value == -1)
+                    if (oDimension.QuestionType == QuestionTypes.FreeNumeric && oDimension.Value == -1)
                         return true;
                     if (oDimension.QuestionType == QuestionTypes.List && (oDimension.CurrentAnswer == null || oDimension.CurrentAnswer.IsBlankAnswer()))
                         return true;

@@ -1554,7 +1554,7 @@ namespace ZALDETIA.ManualLineConfigurator
 
         public ZALDETIA.CommonLibrary.QuoteSpecialOrderApprovalChanges ForceQuoteSpecialOrderApproval
         {
-            get { return ZALDETIA.CommonLibrary.QuoteSpecialOrderApprovalChanges.NoChanges; }
+            get { return ZALDETIA.CommonLibrary.QuoteSpecialOrderApprovalChanges.NoChange; }
             set { return; }
         }
     

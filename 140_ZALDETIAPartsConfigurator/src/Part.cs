@@ -42,7 +42,7 @@ namespace ZALDETIA.PartsConfigurator
 
         private string m_sCutLengthUnitOfMeasure = null;
 
-        private PartUnitOfMeasureSource m_ePricingUnitOfMeasureSource = PartUnitOfMeasureSource.UnitOfMeasure; //original source of the UOM for ListPricePerUnit
+        private PartUnitOfMeasureSource m_ePricingUnitOfMeasureSource = PartUnitOfMeasureSource.Resell; //original source of the UOM for ListPricePerUnit
 
         private float? m_fStockLength = null;
 

@@ -38,7 +38,7 @@ Partial Public Class NonCS_Description
         ' and StringValue is shown in preference to DisplayName. With no answer selected, the
         ' float value is used for both.
         Select Case oQ.QuestionType
-            Case QuestionTypes.Numeric
+            Case QuestionTypes.FreeNumeric
                 StandardAnswer = oQ.CurrentFloatValue.ToString
                 Standard_AnswerDisplay = oQ.CurrentFloatValue.ToString
             Case QuestionTypes.DropDown
@@ -270,7 +270,7 @@ Partial Public Class NonCS_Description
         ' Only three types are handled here; IDDropDown and any other type leave the answer as
         ' Nothing. Formula answers show DisplayName, not the string value used for questions.
         Select Case oD.QuestionType
-            Case QuestionTypes.Numeric
+            Case QuestionTypes.FreeNumeric
                 StandardAnswer = oD.Value.ToString
                 Standard_AnswerDisplay = oD.Value.ToString
             Case QuestionTypes.DropDown

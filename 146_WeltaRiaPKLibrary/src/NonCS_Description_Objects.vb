@@ -426,13 +426,13 @@ Partial Public Class NonCS_Description
                 Dim Aws As Answer
                 Dim flt As Single
                 Select Case QuestionToAdd.QuestionType
-                    Case QuestionTypes.MultipleChoice, QuestionTypes.Custom
+                    Case QuestionTypes.MultiChoiceText, QuestionTypes.Custom
                         Aws = QuestionToAdd.CurrentAnswer
                         If Aws IsNot Nothing Then
                             tmpBackendValue = Aws.BackendName
                             tmpDisplayValue = Aws.DisplayName
                         End If
-                    Case QuestionTypes.Numeric
+                    Case QuestionTypes.FreeNumeric
                         flt = QuestionToAdd.CurrentFloatValue
                         ' Single.ToString uses the current culture, so 1.5 can print as "1,5" and
                         ' the backend value differs by locale.
@@ -519,13 +519,13 @@ Partial Public Class NonCS_Description
                 Dim ItVisible As Boolean
                 Dim flt As Single
                 Select Case DimensionToAdd.QuestionType
-                    Case QuestionTypes.MultipleChoice, QuestionTypes.Custom
+                    Case QuestionTypes.MultiChoiceText, QuestionTypes.Custom
                         Aws = DimensionToAdd.CurrentAnswer
                         If Aws IsNot Nothing Then
                             tmpBackendValue = Aws.BackendName
                             tmpDisplayValue = Aws.DisplayName
                         End If
-                    Case QuestionTypes.Numeric
+                    Case QuestionTypes.FreeNumeric
                         flt = DimensionToAdd.Value
                         tmpBackendValue = flt.ToString
                         tmpDisplayValue = tmpBackendValue

@@ -105,7 +105,7 @@ namespace WeltaRia.UI
 
 
 		/// <summary>
-		/// Same as the question version, but every type except MultipleChoice becomes a drop-down,
+		/// Same as the question version, but every type except MultiChoiceText becomes a drop-down,
 		/// so attrType is always set here.
 		/// </summary>
 		public static string GetDimensionAnswerString(Dimension dimension, string mixedAnswerLabel, bool common, ArrayList allAnswers, ref PropAttributeType attrType, ref bool invalidQuestionType, NumericDisplayParameters numericDisplayParameters)
@@ -132,7 +132,7 @@ namespace WeltaRia.UI
 						}
 					}
 					break;
-				case QuestionTypes.MultipleChoice:
+				case QuestionTypes.MultiChoiceText:
 					attrType = PropAttributeType.BooleanList;
 					break;
 				default:

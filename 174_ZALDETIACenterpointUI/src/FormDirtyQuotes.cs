@@ -137,9 +137,9 @@ namespace ZALDETIA.CenterpointUI
                    );
 
                 // Column 0 stays empty beside the checkbox. The action shows "Order" only for
-                // OrderQuote, and every other process kind shows "Save".
+                // Order, and every other process kind shows "Save".
                 string[] quoteItems = { "", strQuoteNumber, quoteName, quoteProjectName, numberOfDeliveredDrops.ToString(),
-                                        queueBackgroundProcess == QueueBackgroundProcess.OrderQuote ? "Order":"Save" };
+                                        queueBackgroundProcess == QueueBackgroundProcess.Order ? "Order":"Save" };
                 ListViewItem newQuoteLVI = new ListViewItem(quoteItems, -1
                  , SystemColors.WindowText, SystemColors.Window, new System.Drawing.Font("Microsoft Sans Serif", 8.25F, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, ((byte)(0))));
                 ListViewItemTag tagItem = new ListViewItemTag();

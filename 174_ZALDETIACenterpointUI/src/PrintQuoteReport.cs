@@ -81,7 +81,7 @@ namespace ZALDETIA.CenterpointUI
             {
                 // Only single-quote reports are loaded here, to match the one-quote package built
                 // just below.
-                ActiveReportList allActiveReports = m_oAppObject.LocalDataAccess.GetAllActiveReports(ClientIDs, true, m_oAppObject.AppConfig.ManufacturerSeeAllReports, new List<ReportQuoteNum>(new ReportQuoteNum[] { ReportQuoteNum.OneQuote }));
+                ActiveReportList allActiveReports = m_oAppObject.LocalDataAccess.GetAllActiveReports(ClientIDs, true, m_oAppObject.AppConfig.ManufacturerSeeAllReports, new List<ReportQuoteNum>(new ReportQuoteNum[] { ReportQuoteNum.SingleQuote }));
 
                 string sPrintQuoteFilePath = null;
                 // The temp data file must exist before any output path runs. It is deleted at the
@@ -135,7 +135,7 @@ namespace ZALDETIA.CenterpointUI
             if (m_oAppObject != null)
             {
                 // Multiple-quote layouts only, to match the multi-quote package built below.
-                ActiveReportList allActiveReports = m_oAppObject.LocalDataAccess.GetAllActiveReports(ClientIDs, true, m_oAppObject.AppConfig.ManufacturerSeeAllReports, new List<ReportQuoteNum>(new ReportQuoteNum[] { ReportQuoteNum.MultipleQuotes }));
+                ActiveReportList allActiveReports = m_oAppObject.LocalDataAccess.GetAllActiveReports(ClientIDs, true, m_oAppObject.AppConfig.ManufacturerSeeAllReports, new List<ReportQuoteNum>(new ReportQuoteNum[] { ReportQuoteNum.MultiQuote }));
 
                 string sPrintQuoteFilePath = GenerateFilePath();
                 PackageQuotes(sPrintQuoteFilePath, Quotes, AvailableReportOptions, PrintHeader);
@@ -398,7 +398,7 @@ namespace ZALDETIA.CenterpointUI
             ActiveReportList allActiveReports;
             BatchPrintingQuoteReportInfo FaxReportInfo;
             string sPrintQuoteFilePath = string.Empty;
-            allActiveReports = m_oAppObject.LocalDataAccess.GetAllActiveReports(ClientIDs, true, m_oAppObject.AppConfig.ManufacturerSeeAllReports, new List<ReportQuoteNum>(new ReportQuoteNum[] { ReportQuoteNum.OneQuote }));
+            allActiveReports = m_oAppObject.LocalDataAccess.GetAllActiveReports(ClientIDs, true, m_oAppObject.AppConfig.ManufacturerSeeAllReports, new List<ReportQuoteNum>(new ReportQuoteNum[] { ReportQuoteNum.SingleQuote }));
             List<BatchPrintingQuoteReportInfo> FaxReportInfos = new List<BatchPrintingQuoteReportInfo>();
 
             foreach (clsQuotation Quote in Quotes)
@@ -475,7 +475,7 @@ namespace ZALDETIA.CenterpointUI
             if (LoadMultipleQuoteReports == false)
             {
                 //we only want reports that are for one quote
-                quoteNumberTypes = new List<ReportQuoteNum>(new ReportQuoteNum[] { ReportQuoteNum.OneQuote });
+                quoteNumberTypes = new List<ReportQuoteNum>(new ReportQuoteNum[] { ReportQuoteNum.SingleQuote });
             }
 
             var reports = AppObject.LocalDataAccess.GetAllActiveReports(ClientIDs, true, AppObject.AppConfig.ManufacturerSeeAllReports, quoteNumberTypes);
@@ -484,7 +484,7 @@ namespace ZALDETIA.CenterpointUI
                 bool use = false;
                 // For single-quote reports, the programming-point veto is checked first and
                 // overrides ShowAllActiveReports.
-                if (oReport.ReportQuoteNumber == ReportQuoteNum.OneQuote && ProgrammingPoints.CustomQuotePrintProcessing(Quote, AppObject, oReport) == false)
+                if (oReport.ReportQuoteNumber == ReportQuoteNum.SingleQuote && ProgrammingPoints.CustomQuotePrintProcessing(Quote, AppObject, oReport) == false)
                 {
                     use = false;
                 }

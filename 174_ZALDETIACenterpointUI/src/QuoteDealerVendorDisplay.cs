@@ -670,8 +670,8 @@ namespace ZALDETIA.CenterpointUI
 		}
 
 		/// <summary>
-		/// Adds a line for a vendor. An existing vendor quote is opened in edit mode with an
-		/// AddLine request. Otherwise a new vendor quote is created, seeded with the quote's
+		/// Adds a line for a vendor. An existing vendor quote is opened in edit mode with a
+		/// NewLine request. Otherwise a new vendor quote is created, seeded with the quote's
 		/// project and quotation names and the vendor's PO number.
 		/// </summary>
 		public void AddLine(int VendorID)
@@ -682,7 +682,7 @@ namespace ZALDETIA.CenterpointUI
 			{
                 oDealerVendorQuote = m_oQuote.DealerVendors.GetVendorQuote(VendorID);
 				var oInputData = new QuoteInputData();
-				oInputData.LineEditRequest = LineEditRequestType.AddLine;
+				oInputData.LineEditRequest = LineEditRequestType.NewLine;
 				EditQuote(oDealerVendorQuote, oInputData);
 			}
 			else
@@ -690,7 +690,7 @@ namespace ZALDETIA.CenterpointUI
 				oDealerVendorQuote = m_oQuote.DealerVendors.AddVendor(VendorID, Guid.NewGuid());
 
 				QuoteInputData alNewInputData = new QuoteInputData();
-				alNewInputData.LineEditRequest = LineEditRequestType.AddLine;
+				alNewInputData.LineEditRequest = LineEditRequestType.NewLine;
 
 				alNewInputData.PONumber = GetVendorPOInfo(VendorID).PONumber;
 				alNewInputData.ProjectName = m_oQuote.ProjectName;
@@ -1198,7 +1198,7 @@ namespace ZALDETIA.CenterpointUI
 			foreach (DataGridViewRow dgvr in dataGridViewVendorQuotes.Rows)
 			{
 				var oInputData = new QuoteInputData();
-				oInputData.LineEditRequest = LineEditRequestType.PricingPreferenceChange;
+				oInputData.LineEditRequest = LineEditRequestType.ChangePricingPreferences;
 				EditQuote((DealerVendorQuote)dgvr.Tag, oInputData);
 			}
 		}
@@ -1209,7 +1209,7 @@ namespace ZALDETIA.CenterpointUI
 			{
 				var oInputData = new QuoteInputData();
 				oInputData.PricingGlobalChanges = globalChanges;
-				oInputData.LineEditRequest = LineEditRequestType.GlobalPriceChange;
+				oInputData.LineEditRequest = LineEditRequestType.GlobalPricingChange;
 				EditQuote((DealerVendorQuote)dgvr.Tag, oInputData);
 			}
 		}
@@ -1229,7 +1229,7 @@ namespace ZALDETIA.CenterpointUI
 				// AffectedLIMs is set separately for each vendor.
 				oInputData.ModifiedQuoteHeaderField.LoadSerialization(serializedData);
 				oInputData.ModifiedQuoteHeaderFieldType = fieldType;
-				oInputData.LineEditRequest = LineEditRequestType.QuoteHeaderFieldChanged;
+				oInputData.LineEditRequest = LineEditRequestType.QuoteHeaderFieldChange;
 				DealerVendorQuote oDv = (DealerVendorQuote)row.Tag;
 				List<Guid> affectedLIMs = new List<Guid>();
 				foreach (clsLineItemMaster oLIM in m_oQuote.GetVendorLinesForQuote(oDv)) 

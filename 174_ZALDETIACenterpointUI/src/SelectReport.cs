@@ -67,7 +67,7 @@ namespace ZALDETIA.CenterpointUI
         private bool bPrintReport = false;
         private bool bFaxReport = false;
         private bool bSignReport = false;
-        private ReportQuoteNum m_eReportQuoteNumber = ReportQuoteNum.CURRENT_QUOTE;
+        private ReportQuoteNum m_eReportQuoteNumber = ReportQuoteNum.SingleQuote;
         private bool m_bMultiQuoteSecurity;
         private ActiveReports.ActiveReportWrapper m_oActiveReport;
 
@@ -433,7 +433,7 @@ namespace ZALDETIA.CenterpointUI
                     // Each report goes to exactly one list, depending on its quote scope:
                     // current-quote reports go to the single tab, and all others go to the multi
                     // tab.
-                    if(ReportQuoteNum.CURRENT_QUOTE == rpt.ReportQuoteNumber)
+                    if(ReportQuoteNum.SingleQuote == rpt.ReportQuoteNumber)
                     {
                         listReports.Items.Add(rpt);
                     }
@@ -584,7 +584,7 @@ namespace ZALDETIA.CenterpointUI
             // Auto-loading always works on the current-quote list, so the quote scope is fixed to
             // the current quote.
             listReportsBox = this.listReports;
-            m_eReportQuoteNumber = ReportQuoteNum.CURRENT_QUOTE;
+            m_eReportQuoteNumber = ReportQuoteNum.SingleQuote;
 
             if(listReportsBox != null && listReportsBox.SelectedItem != null)
             {
@@ -779,12 +779,12 @@ namespace ZALDETIA.CenterpointUI
             if(tcBoth.SelectedTab == tpSingle)
             {
                 listReportsBox = this.listReports;
-                m_eReportQuoteNumber = ReportQuoteNum.CURRENT_QUOTE;
+                m_eReportQuoteNumber = ReportQuoteNum.SingleQuote;
             }
             else if(tcBoth.SelectedTab == tpMulti)
             {
                 listReportsBox = this.listReportsMulti;
-                m_eReportQuoteNumber = ReportQuoteNum.ALL_QUOTES;
+                m_eReportQuoteNumber = ReportQuoteNum.MultiQuote;
             }
 
             if(listReportsBox != null && listReportsBox.SelectedItem != null)
@@ -1023,12 +1023,12 @@ namespace ZALDETIA.CenterpointUI
             if(tcBoth.SelectedTab == tpSingle)
             {
                 listReportsBox = this.listReports;
-                m_eReportQuoteNumber = ReportQuoteNum.CURRENT_QUOTE;
+                m_eReportQuoteNumber = ReportQuoteNum.SingleQuote;
             }
             else if(tcBoth.SelectedTab == tpMulti)
             {
                 listReportsBox = this.listReportsMulti;
-                m_eReportQuoteNumber = ReportQuoteNum.ALL_QUOTES;
+                m_eReportQuoteNumber = ReportQuoteNum.MultiQuote;
             }
 
             if(listReportsBox != null && listReportsBox.SelectedItem != null)
@@ -1147,7 +1147,7 @@ namespace ZALDETIA.CenterpointUI
             // error message instead.
             if(tcBoth.SelectedTab == tpSingle)
             {
-                m_eReportQuoteNumber = ReportQuoteNum.CURRENT_QUOTE;
+                m_eReportQuoteNumber = ReportQuoteNum.SingleQuote;
                 if(listReports.SelectedItem != null)
                 {
 

@@ -927,8 +927,8 @@ namespace ZALDETIA.CenterpointUI
                         // Clearing the queued action on success keeps the quote from being picked
                         // up again. A failed quote keeps its action and has its upload count
                         // raised instead.
-                        if (processRequested != QueueBackgroundProcess.Nothing)
-                            m_oAppObject.LocalDataAccess.SetQuoteBackgroundProcess(quotation.QuotationID, QueueBackgroundProcess.Nothing, Guid.Empty);
+                        if (processRequested != QueueBackgroundProcess.None)
+                            m_oAppObject.LocalDataAccess.SetQuoteBackgroundProcess(quotation.QuotationID, QueueBackgroundProcess.None, Guid.Empty);
 
                         resultText = Strings.UploadQuotesThreadForm_Done;
                         WriteMessageToLogFile(resultText);
@@ -1105,8 +1105,8 @@ namespace ZALDETIA.CenterpointUI
 
                         m_oAppObject.LocalDataAccess.UpdateQuoteDirtyBit(quotation.QuotationID, cQuoteDirtyBit);
 
-                        if (processRequested != QueueBackgroundProcess.Nothing)
-                            m_oAppObject.LocalDataAccess.SetQuoteBackgroundProcess(quotation.QuotationID, QueueBackgroundProcess.Nothing, Guid.Empty);
+                        if (processRequested != QueueBackgroundProcess.None)
+                            m_oAppObject.LocalDataAccess.SetQuoteBackgroundProcess(quotation.QuotationID, QueueBackgroundProcess.None, Guid.Empty);
                         resultText = "Done";
                     }
                     else

@@ -365,12 +365,12 @@ namespace ZALDETIA.CenterpointUI
                 string quoteNumber = "";
                 QuoteErrors quoteErrors = QuoteErrors.None;
                 QuoteLocations quoteLocation = QuoteLocations.Undefined;
-                QueueBackgroundProcess queueProcess = QueueBackgroundProcess.NoAction;
+                QueueBackgroundProcess queueProcess = QueueBackgroundProcess.None;
 
                 oAppObject.LocalDataAccess.GetQuoteDataForSingleQuote(quoteID, ref quoteName, ref projectName, ref quoteStatus, ref quoteLocation, ref quoteNumber, ref quoteErrors, ref failedCount, ref processCount, ref queueProcess);
 
                 // The leading empty string fills the checkbox column. Any value other than
-                // ConvertToOrder, including NoAction, is shown as "Save".
+                // ConvertToOrder, including None, is shown as "Save".
                 ListViewItem li = new ListViewItem(new string[] {
                     "",
                     quoteNumber,

@@ -24,7 +24,7 @@ Public Class WindowFashion
 				m_uomConversionFactor = 1.0
 				If Me.LibraryObject IsNot Nothing Then
 					If Me.LibraryObject.DataAccess IsNot Nothing Then
-						If Me.LibraryObject.DataAccess.BackendMeasurementType = ManufacturerMeasurementTypes.Inches Then
+						If Me.LibraryObject.DataAccess.BackendMeasurementType = ManufacturerMeasurementTypes.ImperialInches Then
 							m_uomConversionFactor = ConvertInchesToMillimeters(1)
 						End If
 					End If

@@ -48,7 +48,7 @@ Partial Public Class BillOfMaterials
                         If oQ.CurrentAnswer Is Nothing = False Then
                             returnValue = oQ.CurrentAnswer.FloatValue
                         End If
-                    Case QuestionTypes.Numeric
+                    Case QuestionTypes.FreeNumeric
                         Dim value As Single
                         If Single.TryParse(oQ.CurrentStringValue, value) Then
                             returnValue = value

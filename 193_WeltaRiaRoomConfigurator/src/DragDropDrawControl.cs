@@ -1037,7 +1037,7 @@ namespace WeltaRia.RoomConfigurator
                 switch (q.QuestionType)
                 {
                   case QuestionTypes.Dependent:
-                  case QuestionTypes.MultipleChoice:
+                  case QuestionTypes.MultiChoiceText:
 
                     if(qClone.CurrentAnswer!=null)
                     {
@@ -1054,7 +1054,7 @@ namespace WeltaRia.RoomConfigurator
                     }
                     }
                     break;
-                  case QuestionTypes.Numeric:
+                  case QuestionTypes.FreeNumeric:
                   case QuestionTypes.Text:
                     q.CurrentFloatValue = qClone.CurrentFloatValue;
                     q.CurrentStringValue = qClone.CurrentStringValue;

@@ -192,7 +192,7 @@ namespace WeltaRia.RoomConfigurator
                                             {
                                                 if (oT.oD.ConvertUOM)
                                                 {
-                                                    if (m_oNumericDisplayParameters.BackendMeasurementType == ManufacturerMeasurementTypes.Millimetre)
+                                                    if (m_oNumericDisplayParameters.BackendMeasurementType == ManufacturerMeasurementTypes.Metric)
                                                     {
                                                         fValue = GeneralMath.ConvertInchesToMillimeters(fValue);
                                                     }
@@ -215,7 +215,7 @@ namespace WeltaRia.RoomConfigurator
                                         {
                                             fValue = 0.0f;
                                             fValue = new NumberParser().ParseToInches(((string)(e.Answer)));
-                                            if (m_oNumericDisplayParameters.BackendMeasurementType == ManufacturerMeasurementTypes.Millimetre)
+                                            if (m_oNumericDisplayParameters.BackendMeasurementType == ManufacturerMeasurementTypes.Metric)
                                             {
                                                 fValue = GeneralMath.ConvertInchesToMillimeters(fValue);
                                             }
@@ -230,7 +230,7 @@ namespace WeltaRia.RoomConfigurator
                                     // float.Parse uses the current culture's decimal separator.
                                     // With conversion on and a non-metric backend, 317.5 mm is
                                     // stored as 12.5 inches.
-                                    case ManufacturerMeasurementTypes.Millimetre:
+                                    case ManufacturerMeasurementTypes.Metric:
                                         try
                                         {
                                             fValue = float.Parse((string)e.Answer);
@@ -238,7 +238,7 @@ namespace WeltaRia.RoomConfigurator
                                             {
                                                 if (oT.oD.ConvertUOM)
                                                 {
-                                                    if (m_oNumericDisplayParameters.BackendMeasurementType != ManufacturerMeasurementTypes.Millimetre)
+                                                    if (m_oNumericDisplayParameters.BackendMeasurementType != ManufacturerMeasurementTypes.Metric)
                                                     {
                                                         fValue = GeneralMath.ConvertMillimetersToInches(fValue);
                                                     }

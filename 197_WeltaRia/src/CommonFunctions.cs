@@ -88,12 +88,12 @@ namespace WeltaRia
 			// Millimetre input is converted to inches only when the backend is not millimetres and
 			// UOMConversion is set. Fractional display input is converted to millimetres only when
 			// the backend is millimetres. ConvertDisplayType is not used here.
-			if(DisplayType == ManufacturerMeasurementTypes.Decimal_MM)
+			if(DisplayType == ManufacturerMeasurementTypes.Metric)
 			{
 				MyAnswer = float.Parse(sAnswer);									// takes care of decimal
 				// If Backend is InchesDecimal we must perform the unit conversion at this time.  Otherwise, the conversion for ConvertDisplayType
 				// will convert the measurement twice - not once per ParadigmPlus.Layout.cs documentation for ParseFreeNumeric.
-				if(BackendType != ManufacturerMeasurementTypes.Decimal_MM && UOMConversion)
+				if(BackendType != ManufacturerMeasurementTypes.Metric && UOMConversion)
 					MyAnswer = GeneralMath.ConvertMillimetersToInches(MyAnswer);
 			}
 			else if(DisplayType == ManufacturerMeasurementTypes.Imperial
@@ -104,7 +104,7 @@ namespace WeltaRia
 				MyAnswer = p.ParseToInches(sAnswer);							// takes care of fraction
 				// If Backend is InchesDecimal we must perform the unit conversion at this time.  Otherwise, the conversion for ConvertDisplayType
 				// will convert the measurement twice - not once per ParadigmPlus.Layout.cs documentation for ParseFreeNumeric.
-				if(BackendType == ManufacturerMeasurementTypes.Decimal_MM && UOMConversion)
+				if(BackendType == ManufacturerMeasurementTypes.Metric && UOMConversion)
 					MyAnswer = GeneralMath.ConvertInchesToMillimeters(MyAnswer);
 			}
 			else
@@ -137,7 +137,7 @@ namespace WeltaRia
 		}
 
 		/// <summary>
-		/// Returns the tolerance in inches, for example Sixteenth gives 0.0625. An unlisted
+		/// Returns the tolerance in inches, for example Sixteen gives 0.0625. An unlisted
 		/// tolerance gives 0.
 		/// </summary>
 		public static float GetTolerance( MeasurementTypesFractionTolerance FractionTolerance )
@@ -145,16 +145,16 @@ namespace WeltaRia
 			float flTolerance = 0f;
 			switch(FractionTolerance)
 			{
-				case MeasurementTypesFractionTolerance.Eighth:
+				case MeasurementTypesFractionTolerance.Eight:
 					flTolerance = 0.125f;
 					break;
-				case MeasurementTypesFractionTolerance.Sixteenth:
+				case MeasurementTypesFractionTolerance.Sixteen:
 					flTolerance = 0.0625f;
 					break;
-				case MeasurementTypesFractionTolerance.ThIrtySecond:
+				case MeasurementTypesFractionTolerance.ThirtyTwo:
 					flTolerance = 0.03125f;
 					break;
-				case MeasurementTypesFractionTolerance.SixtyFourth:
+				case MeasurementTypesFractionTolerance.SixtyFour:
 					flTolerance = 0.015625f;
 					break;
 			}

@@ -2912,16 +2912,6 @@ namespace WeltaRia
         MultiChoiceText = 3,
         Separator,
         Combo_Edit, Combo_NoEdit, TextBox, RadioButton, List, Remark, SingleChoice, Continuous, Discrete, Integer, String,
-        Numeric = FreeNumeric,
-        WholeNumeric = MultiChoiceNumeric,
-        MultipleChoice = MultiChoiceText,
-        OptionBox = FreeText,
-        PercentageQuestion = FreeNumeric,
-        ValueQuestion = MultiChoiceNumeric,
-        RepeaterQuestion = MultiChoiceText,
-        BooleanQuestion = FreeText,
-        estFreeNumeric = FreeNumeric,
-        estFreeString = FreeText,
         // Members the business logic names (appended).
         Alphanumeric = 16,
         Answer = 17,
@@ -2962,8 +2952,6 @@ namespace WeltaRia
         MultiColumnCombo = 56,
         // Members the PK libraries name (appended).
         DecimalType = 57, NumericType = 58, DropDownListType = 59, TextBoxType = 60,
-        enumNumeric = MultiChoiceNumeric,
-        enumText = MultiChoiceText,
         // Members the bill of materials PK library (110, 145, 182) names (appended).
         DatabaseType = 2400, DropDown, FloatList, FloatType, IntegerType, Number, POSITIVEWHOLENUMBER, SelectionType,
         STRING_ENUM, StringList, YesNo,
@@ -2983,8 +2971,6 @@ namespace WeltaRia
         None = 5124, ctDimension, ctFormula, ctChoices, ctString,
         // More members the grille patterns name (appended).
         SingleSelectCombo = 6000, SingleSelectRadio,
-        // 059's AnswersHaveValidImage names the dimension questions.
-        Dimensions = Dimension,
         // Members the PK libraries name (appended).
         BasicTextBox = 6175,
         Bullet = 6176,
@@ -3045,8 +3031,6 @@ namespace WeltaRia
         TrueString = 6429,
         // 165's property panels name them (appended).
         Question = 6430, Enumeration, ExtendedAnswerValue,
-        // Named by the older DEC controls (243) and the configurator's screens (132): the list of numeric answers.
-        Select = MultiChoiceNumeric,
         // Named by the configurator's screens (132).
         FreeEntry = 6440,
         ManyChoice = 6441,
@@ -3074,13 +3058,13 @@ namespace WeltaRia
         Message = 6460,
         RadioList = 6461,
         Selection = 6462,
-        // 059's names for the two list (multiple-choice) types: numeric answers, which a dimension
-        // with a list of sizes has (Window.CustomToStandard), and text answers.
-        eQTDimensionList = MultiChoiceNumeric,
-        eQTQuestionList = MultiChoiceText,
         // Named by 073's unit test run: a single select whose answers show images, and a decimal number entry (appended).
         SingleSelectWithImage = 6465,
-        NumericWithDecimals = DecimalQuestion
+        NumericWithDecimals = DecimalQuestion,
+        // The preference code's (018) choice types of other versions, set by their answer: a yes/no question and an
+        // option box, not free text.
+        BooleanQuestion = 6466,
+        OptionBox = 6467
     }
 
     public enum QuickCodeTypes

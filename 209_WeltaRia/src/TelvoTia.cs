@@ -420,7 +420,7 @@ namespace WeltaRia
 
                             // Parametrics, windowsets and wrappings have no limit. They are always
                             // loaded and stored by base DLL name.
-                            case PKCommonLibrary.PKDLLTypes.Parametrics:
+                            case PKCommonLibrary.PKDLLTypes.Parametric:
                                 {
                                     pDictonary = pkCache.ParametricCacheAssembly;
                                     psWithinPKDirectory = m_sParametricDirectory;
@@ -445,7 +445,7 @@ namespace WeltaRia
                                 }
                                 break;
 
-                            case PKCommonLibrary.PKDLLTypes.Wrapping:
+                            case PKCommonLibrary.PKDLLTypes.Wrap:
                                 {
                                     pDictonary = pkCache.WrappingCacheAssembly;
                                     psWithinPKDirectory = m_sWrappingDirectory;
@@ -461,7 +461,7 @@ namespace WeltaRia
                                 }
                                 break;
 
-                            case PKCommonLibrary.PKDLLTypes.CommonClass:
+                            case PKCommonLibrary.PKDLLTypes.Common:
                                 psWithinPKDirectory = m_sCommonDirectory;
                                 break;
 
@@ -566,7 +566,7 @@ namespace WeltaRia
                                         }
                                         break;
 
-                                    case PKCommonLibrary.PKDLLTypes.CommonClass:
+                                    case PKCommonLibrary.PKDLLTypes.Common:
                                         pkCache.CommonAssembly = CachedAssembly;
                                         break;
 
@@ -1665,7 +1665,7 @@ namespace WeltaRia
             }
             else
             {
-                pAssembly = LoadVBNETAssembly("WRAP" + WrapID.ToString() + ".dll", PKCommonLibrary.PKDLLTypes.Wrapping, m_sWrappingDirectory, false);
+                pAssembly = LoadVBNETAssembly("WRAP" + WrapID.ToString() + ".dll", PKCommonLibrary.PKDLLTypes.Wrap, m_sWrappingDirectory, false);
             }
 
             if (pAssembly != null)
@@ -1753,7 +1753,7 @@ namespace WeltaRia
             }
             else
             {
-                pAssembly = LoadVBNETAssembly("P" + GetFileNameFromMoniker(Moniker) + ".dll", PKCommonLibrary.PKDLLTypes.Parametrics, m_sParametricDirectory, false);
+                pAssembly = LoadVBNETAssembly("P" + GetFileNameFromMoniker(Moniker) + ".dll", PKCommonLibrary.PKDLLTypes.Parametric, m_sParametricDirectory, false);
             }
 
             if (pAssembly != null)
@@ -1847,7 +1847,7 @@ namespace WeltaRia
             }
             else
             {
-                pAssembly = LoadVBNETAssembly("Common.dll", PKCommonLibrary.PKDLLTypes.CommonClass, m_sCommonDirectory, false);
+                pAssembly = LoadVBNETAssembly("Common.dll", PKCommonLibrary.PKDLLTypes.Common, m_sCommonDirectory, false);
             }
 
             if (pAssembly != null)
@@ -2057,7 +2057,7 @@ namespace WeltaRia
 
         private void LogPKCacheMRULoading(PKCommonLibrary.PKDLLTypes dllType, int dllID, Int32 brandID)
         {
-            if ((m_eTraceLog & PKCommonLibrary.PKCacheLogLevels.MRULoading) == PKCommonLibrary.PKCacheLogLevels.MRULoading)
+            if ((m_eTraceLog & PKCommonLibrary.PKCacheLogLevels.MRUPreLoad) == PKCommonLibrary.PKCacheLogLevels.MRUPreLoad)
             {
                 string itemName = "Brand=" + brandID.ToString();
                 itemName = itemName + "; ID=" + dllID;

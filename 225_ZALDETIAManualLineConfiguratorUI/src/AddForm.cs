@@ -103,7 +103,7 @@ namespace ZALDETIA.ManualLineConfigurator.UI
 		///////////////////////
 		// Special Fractions version
 		///////////////////////
-		private MeasurementTypesFractionTolerance m_frtol = MeasurementTypesFractionTolerance.Sixtyfourth;
+		private MeasurementTypesFractionTolerance m_frtol = MeasurementTypesFractionTolerance.SixtyFour;
 		private float m_fTolerance = 0.125f;
 
 		///////////////////////
@@ -169,16 +169,16 @@ namespace ZALDETIA.ManualLineConfigurator.UI
 			int denom = 0;
 			switch (m_frtol)
 			{
-				case MeasurementTypesFractionTolerance.Eighth:
+				case MeasurementTypesFractionTolerance.Eight:
 					denom = 8;
 					break;
-				case MeasurementTypesFractionTolerance.Sixteenth:
+				case MeasurementTypesFractionTolerance.Sixteen:
 					denom = 16;
 					break;
-				case MeasurementTypesFractionTolerance.Thirtysecond:
+				case MeasurementTypesFractionTolerance.ThirtyTwo:
 					denom = 32;
 					break;
-				case MeasurementTypesFractionTolerance.Sixtyfourth:
+				case MeasurementTypesFractionTolerance.SixtyFour:
 					denom = 64;
 					break;
 				// Any other tolerance falls back to sixty-fourths.
@@ -187,7 +187,7 @@ namespace ZALDETIA.ManualLineConfigurator.UI
 					break;
 			}
 
-			// For example, Sixteenth gives 1/16 = 0.0625. Measurements are rounded to the nearest
+			// For example, Sixteen gives 1/16 = 0.0625. Measurements are rounded to the nearest
 			// multiple of this value.
 			m_fTolerance = GeneralMath.ConvertFractionToDecimal("1/" + denom.ToString());
 
@@ -1276,16 +1276,16 @@ namespace ZALDETIA.ManualLineConfigurator.UI
 			// An unlisted tolerance leaves InchesDen as passed in.
 			switch (mtft)
 			{
-				case MeasurementTypesFractionTolerance.Eighth:
+				case MeasurementTypesFractionTolerance.Eight:
 					InchesDen = 8;
 					break;
-				case MeasurementTypesFractionTolerance.Sixteenth:
+				case MeasurementTypesFractionTolerance.Sixteen:
 					InchesDen = 16;
 					break;
-				case MeasurementTypesFractionTolerance.Thirtysecond:
+				case MeasurementTypesFractionTolerance.ThirtyTwo:
 					InchesDen = 32;
 					break;
-				case MeasurementTypesFractionTolerance.Sixtyfourth:
+				case MeasurementTypesFractionTolerance.SixtyFour:
 					InchesDen = 64;
 					break;
 			}

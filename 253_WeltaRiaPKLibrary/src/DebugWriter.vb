@@ -296,7 +296,7 @@ Public Class DebugWriter
                 ' float value, and all other types print their string value.
                 If oQuestion.Visible Then
                     Select Case oQuestion.QuestionType
-                        Case QuestionTypes.Dimension, QuestionTypes.Numeric
+                        Case QuestionTypes.Dimension, QuestionTypes.FreeNumeric
                             sbInfo.Append(nl & vbTab & oQuestion.DisplayName & ": " & oQuestion.CurrentFloatValue.ToString)
                         Case Else
                             sbInfo.Append(nl & vbTab & oQuestion.DisplayName & ": " & oQuestion.CurrentStringValue)

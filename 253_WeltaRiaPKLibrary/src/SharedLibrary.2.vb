@@ -69,7 +69,7 @@ Partial Public Class SharedLibrary
             dimension = windowset.Dimensions("Angle Of Deflection")
             If Not IsNothing(dimension) Then
                 Select Case dimension.QuestionType
-                    Case QuestionTypes.MultipleChoice
+                    Case QuestionTypes.MultiChoiceText
                         If dimension.CurrentAnswer IsNot Nothing Then
                             fAngleOfDeflection = dimension.CurrentAnswer.FloatValue
                         End If

@@ -167,7 +167,7 @@ Public Class SkywallUnit
                     Select Case AngleOfDeflectionDim.QuestionType
                         Case QuestionTypes.Ordinal
                             If AngleOfDeflectionDim.CurrentAnswer IsNot Nothing Then iResult = CType(AngleOfDeflectionDim.CurrentAnswer.FloatValue, Single)
-                        Case QuestionTypes.Numeric
+                        Case QuestionTypes.FreeNumeric
                             iResult = AngleOfDeflectionDim.Value
                     End Select
                 End If

@@ -1133,7 +1133,7 @@ namespace WeltaRia.ProgrammingPoints
 			// Don't update vendor lines.
 			if (lim.IsDealerVendorLine)
 			{
-				lineSkippedReason = PerformUpdatePKSkipReason.VendorLine;
+				lineSkippedReason = PerformUpdatePKSkipReason.DealerVendorLine;
 				return false;
 			}
 
@@ -1205,7 +1205,7 @@ namespace WeltaRia.ProgrammingPoints
 			}
 
 			// Reaching here means every check found the line current.
-			lineSkippedReason = PerformUpdatePKSkipReason.UpToDateLine;
+			lineSkippedReason = PerformUpdatePKSkipReason.NoUpatesNeeded;
 
 			return false;
 		}
@@ -2772,7 +2772,7 @@ namespace WeltaRia.ProgrammingPoints
 					// New entries (length id 0) and not-validated entries look up a length valid
 					// at the warranty date. Others reload their stored length, which must exist
 					// for the expiration to be computed.
-					if (liWarranty.WarrantyLengthID == 0 || liWarranty.Status == LineItemWarrantyStatus.NotValidated)
+					if (liWarranty.WarrantyLengthID == 0 || liWarranty.Status == LineItemWarrantyStatus.NotSet)
 					{
 						// Added or Modified, attempt to get a new WarrantyLengthID and update the entry to Validated status.
 						length = Params.AppObject.DataAccess.GetWarrantyLength(liWarranty.WarrantyID, WarrantyDate);
@@ -2783,9 +2783,9 @@ namespace WeltaRia.ProgrammingPoints
 							Params.SetDirty();
 						}
 
-						if (liWarranty.Status == LineItemWarrantyStatus.NotValidated && Params.SetStatuses)
+						if (liWarranty.Status == LineItemWarrantyStatus.NotSet && Params.SetStatuses)
 						{
-							liWarranty.Status = LineItemWarrantyStatus.Valid;
+							liWarranty.Status = LineItemWarrantyStatus.Active;
 							Params.SetDirty();
 						}
 					}
@@ -2812,7 +2812,7 @@ namespace WeltaRia.ProgrammingPoints
 					// The expiration is set only when missing or not validated, as the warranty
 					// date plus the length in days. For example, an order date of the 1st with a
 					// length of 365 expires 365 days later.
-					if (liWarranty.ExpirationDate == DateTime.MinValue || liWarranty.Status == LineItemWarrantyStatus.NotValidated)
+					if (liWarranty.ExpirationDate == DateTime.MinValue || liWarranty.Status == LineItemWarrantyStatus.NotSet)
 					{
 						liWarranty.ExpirationDate = WarrantyDate.AddDays(Convert.ToDouble(length.Length));
 					}
@@ -2824,7 +2824,7 @@ namespace WeltaRia.ProgrammingPoints
 						liWarranty.Status = LineItemWarrantyStatus.Expired;
 						Params.SetDirty();
 					}
-					else if (Params.Context == WarrantyUpdateContext.ForServiceQuote && liWarranty.Status == LineItemWarrantyStatus.Valid)
+					else if (Params.Context == WarrantyUpdateContext.ForServiceQuote && liWarranty.Status == LineItemWarrantyStatus.Active)
 					{
 						liWarranty.Payable = true;
 						Params.SetDirty();

@@ -26,7 +26,7 @@ namespace Suite.Tests
             Windowset ws = new Windowset(group.DataAccess);
             Window w = new Window { SubUnitType = SubUnitTypes.Normal, ID = Guid.NewGuid() };
             foreach (DimensionList dimensions in new[] { ws.Dimensions, w.Dimensions })
-                foreach (Dimension d in new[] { new Dimension("Width", MeasurementTypes.Width, QuestionTypes.Numeric), new Dimension("Height", MeasurementTypes.Height, QuestionTypes.Numeric) })
+                foreach (Dimension d in new[] { new Dimension("Width", MeasurementTypes.Width, QuestionTypes.FreeNumeric), new Dimension("Height", MeasurementTypes.Height, QuestionTypes.FreeNumeric) })
                 {
                     d.Value = d.MeasurementKind == MeasurementTypes.Width ? width : height;
                     dimensions.Add(d);

@@ -14,7 +14,7 @@ namespace Suite.Tests
         private static Windowset Unit(IDataAccess da, float width, float height)
         {
             Windowset ws = new Windowset(da);
-            foreach (Dimension d in new[] { new Dimension("Width", MeasurementTypes.Width, QuestionTypes.Numeric), new Dimension("Height", MeasurementTypes.Height, QuestionTypes.Numeric) })
+            foreach (Dimension d in new[] { new Dimension("Width", MeasurementTypes.Width, QuestionTypes.FreeNumeric), new Dimension("Height", MeasurementTypes.Height, QuestionTypes.FreeNumeric) })
             {
                 d.Value = d.MeasurementKind == MeasurementTypes.Width ? width : height;
                 ws.Dimensions.Add(d);

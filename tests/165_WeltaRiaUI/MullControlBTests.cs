@@ -25,7 +25,7 @@ namespace Suite.Tests
             var config = new ParadigmPlusAppConfig((string)null);
             var group = new WindowGroup(da.Object, null) { LibraryObject = new VSALibrary(), ParadigmPlusAppConfig = config };
             var mull = new Mull(MullOrientations.Vertical) { Value = 1 };
-            var display = new NumericDisplayParameters(ManufacturerMeasurementTypes.Inches, ManufacturerMeasurementTypes.Inches, CommonFunctions.GetTolerance(MeasurementTypesFractionTolerance.Sixteenth));
+            var display = new NumericDisplayParameters(ManufacturerMeasurementTypes.ImperialInches, ManufacturerMeasurementTypes.ImperialInches, CommonFunctions.GetTolerance(MeasurementTypesFractionTolerance.Sixteen));
 
             using (var form = new Form())
             using (var control = new MullControlB { Dock = DockStyle.Fill })

@@ -16,7 +16,7 @@ namespace Suite.Tests
         [Fact]
         public void AQuestionFillsThePropertyGridWithItsVisibleAnswersAsAPickList()
         {
-            var display = new NumericDisplayParameters(ManufacturerMeasurementTypes.Inches, ManufacturerMeasurementTypes.Inches, CommonFunctions.GetTolerance(MeasurementTypesFractionTolerance.Sixteenth));
+            var display = new NumericDisplayParameters(ManufacturerMeasurementTypes.ImperialInches, ManufacturerMeasurementTypes.ImperialInches, CommonFunctions.GetTolerance(MeasurementTypesFractionTolerance.Sixteen));
             var question = new Question("Color", QuestionTypes.MultiChoiceText);
             var white = new Answer("White", true, 0f);
             question.Answers.Add(white);

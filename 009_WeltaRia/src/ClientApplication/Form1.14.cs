@@ -322,7 +322,7 @@ namespace WeltaRia.ClientApplication
                                                                 AppObject.LocalDataAccess.UpdateQuoteDirtyBit(Quote.QuotationID, LocalQuoteDirtyBit.QuoteNotDirty);
                                                             }
 
-                                                            PrintAfterSaveOrSubmit(Quote, ReportPrintingContextFlags.CertifyQuote);
+                                                            PrintAfterSaveOrSubmit(Quote, ReportPrintingContextFlags.Certify);
 
                                                             if (bThereIsOpenQuote)
                                                             {

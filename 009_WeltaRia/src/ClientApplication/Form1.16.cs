@@ -343,7 +343,7 @@ namespace WeltaRia.ClientApplication
 				//THIS IS WHERE ALL OF THE ACTUAL REPORT PRINTING STUFF HAPPENS.
 				if (oSR.DialogResult == DialogResult.OK)
 				{
-					if (oSR.ReportQuoteNumber == ReportQuoteNum.Single)
+					if (oSR.ReportQuoteNumber == ReportQuoteNum.SingleQuote)
 					{
 						// isOrdering is passed as the alreadySaved argument.
 						printed = this.PrintChosenReportSingle(oSR, lstClientID, oQuote, isOpenQuote, isOrdering);

@@ -584,9 +584,9 @@ namespace WeltaRia.ClientApplication{
             var qPendingMode = AppObject.LocalDataAccess.GetQuoteBackgroundProcess(gQuoteID, out gMachineID, out iUserID);
             if (!AppObject.User.Manufacturer && DR == DialogResult.OK)
             {
-                if (qPendingMode != QueueBackgroundProcess.NONE)
+                if (qPendingMode != QueueBackgroundProcess.None)
                 {
-                    if (qPendingMode == QueueBackgroundProcess.ORDER_QUOTE)
+                    if (qPendingMode == QueueBackgroundProcess.Order)
                         Message = Strings.ThisQuoteIsQueuedToBeOrderedIfYouChooseToImportThisQuoteTheQuoteWillNoLongerBeOrderedAreYouSureYouWantToImportThisQuote;
                     else
                         Message = Strings.ThisQuoteIsQueuedForABackgroundProcessIfYouChooseToImportThisQuoteTheBackgroundProcessWillNoLongerBePerformedAreYouSureYouWantToImportThisQuote;
@@ -595,7 +595,7 @@ namespace WeltaRia.ClientApplication{
                     // background job is dropped first. With SuppressMessage it is dropped without
                     // asking. Cancelling leaves the queue alone and imports nothing.
                     if (SuppressMessage || ZALDETIABox.Show(Message, Strings.Warning, MessageBoxButtons.OKCancel) == DialogResult.OK)
-                        AppObject.LocalDataAccess.SetQuoteBackgroundProcess(gQuoteID, QueueBackgroundProcess.NONE, Guid.Empty);
+                        AppObject.LocalDataAccess.SetQuoteBackgroundProcess(gQuoteID, QueueBackgroundProcess.None, Guid.Empty);
                     else
                         return;
                 }

@@ -150,15 +150,15 @@ namespace WeltaRia.ClientApplication {
             oi.AppObject = this.AppObject;
             retValue = oi.RunIntegration(this.AppObject.User.ApplicationPreferences.OrderIntegrationExportPath, out errMsg);
             // Success is shown only when asked for, while failures are shown for every mode except
-            // DoNotDisplay.
+            // NoUI.
             if (retValue && showUI == OrderIntegrationDisplay.DisplayWithSuccess) {
               ZALDETIABox.Show(WeltaRia.CenterpointResources.Strings.OrderIntegrationExportComplete, WeltaRia.CenterpointResources.Strings.OrderIntegration);
             }
-            else if (retValue == false && showUI != OrderIntegrationDisplay.DoNotDisplay) {
+            else if (retValue == false && showUI != OrderIntegrationDisplay.NoUI) {
               ZALDETIABox.Show(errMsg, WeltaRia.CenterpointResources.Strings.Error);
             }
           }
-          else if (showUI != OrderIntegrationDisplay.DoNotDisplay) {
+          else if (showUI != OrderIntegrationDisplay.NoUI) {
             ZALDETIABox.Show(WeltaRia.CenterpointResources.Strings.OrderIntegrationCreationError + Environment.NewLine + errMsg + Environment.NewLine + integrationData.GetObjectInformation(),
               WeltaRia.CenterpointResources.Strings.Error);
           }

@@ -92,7 +92,7 @@ namespace WeltaRia.ClientApplication
                             if (copiedLine != null)
                             {
                                 QuoteInputData InputData = new QuoteInputData();
-                                InputData.LineEditRequest = LineEditRequestType.Copy;
+                                InputData.LineEditRequest = LineEditRequestType.CopyLine;
                                 InputData.QuoteID = targetID;
                                 InputData.OriginQuoteID = originID;
                                 InputData.QuoteCopyOptions = options;
@@ -498,9 +498,9 @@ namespace WeltaRia.ClientApplication
 
                     SetFocusToOurProcess();
 
-                    // Only AddLineItem requests run a line edit on a new quote; other request
+                    // Only NewLine requests run a line edit on a new quote; other request
                     // types just create the quote with its header and pricing set.
-                    if (InputData.LineEditRequest == LineEditRequestType.AddLineItem)
+                    if (InputData.LineEditRequest == LineEditRequestType.NewLine)
                     {
                         /* Perform Line Item Edit Request Actions for the Quote */
                         this.m_oQuoteControl.PerformEditRequest(targetQuoteID, null, InputData, ref sPerformRequestMessage, DateTime.Now);
@@ -539,10 +539,10 @@ namespace WeltaRia.ClientApplication
                 switch (InputData.LineEditRequest)
                 {
                     case LineEditRequestType.Configure:
-                    case LineEditRequestType.Copy:
-                    case LineEditRequestType.Delete:
-                    case LineEditRequestType.AddLineItem:
-                    case LineEditRequestType.ModifyLineItem:
+                    case LineEditRequestType.CopyLine:
+                    case LineEditRequestType.DeleteLine:
+                    case LineEditRequestType.NewLine:
+                    case LineEditRequestType.EditLine:
                     case LineEditRequestType.GlobalChange:
                     case LineEditRequestType.DeleteMove:
                     case LineEditRequestType.LineMasterLabourChange:

@@ -273,7 +273,7 @@ private void tsbCopy_Click(object sender, EventArgs e)
 
             // A copy is flagged Add, which also makes SaveCurrentHeader skip the duplicate-name
             // check for it.
-            newItem.Action = QuotePrintHeaderAction.Add;
+            newItem.Action = QuotePrintHeaderAction.New;
             m_oCurrentQuotePrintHeader = newItem;
             QuotePrintHeaders.Add(newItem);
             sSelctedHeaderName = newItem.RealName;
@@ -459,7 +459,7 @@ private bool SaveCurrentHeader()
         MessageBox.Show(Strings.QuoteHeaderIsEmpty, ParentForm.Text);
         return false;
     }
-    if (m_Unsaved && (m_oCurrentQuotePrintHeader == null || (m_oCurrentQuotePrintHeader != null && m_oCurrentQuotePrintHeader.Action != QuotePrintHeaderAction.Add)))
+    if (m_Unsaved && (m_oCurrentQuotePrintHeader == null || (m_oCurrentQuotePrintHeader != null && m_oCurrentQuotePrintHeader.Action != QuotePrintHeaderAction.New)))
     {
         QuotePrintHeader oHead = QuotePrintHeaders.Find(qph => qph.RealName == tbHeaderName.Text.Trim());
         // A local name held only by a Delete-flagged header is free locally, but it is still
@@ -506,7 +506,7 @@ private bool SaveCurrentHeader()
                 if (oTemp.Default)
                 {
                     oTemp.Default = false;
-                    oTemp.Action = QuotePrintHeaderAction.Edit;
+                    oTemp.Action = QuotePrintHeaderAction.Update;
                 }
             }
         }
@@ -537,7 +537,7 @@ private bool SaveCurrentHeader()
         item.AssignedUserID = m_oLogInUser.UserID;
         item.UserID = m_oCurrentEditUser.UserID;
         item.RelatedUsers = new List<Guid>();
-        item.Action = QuotePrintHeaderAction.Add;
+        item.Action = QuotePrintHeaderAction.New;
         // RelatedUsers holds the logged-in user and the edit user, with no duplicate when they are
         // the same.
         item.RelatedUsers.Add(m_oLogInUser.UserID);
@@ -584,7 +584,7 @@ private bool SaveCurrentHeader()
         {
             m_oCurrentQuotePrintHeader.RelatedUsers.Add(m_oCurrentEditUser.UserID);
         }
-        m_oCurrentQuotePrintHeader.Action = QuotePrintHeaderAction.Edit;
+        m_oCurrentQuotePrintHeader.Action = QuotePrintHeaderAction.Update;
     }
     // Reselects the saved header by name, and resets m_Unsaved through the refresh.
     RefreshHeaderList(sName);
@@ -669,7 +669,7 @@ private void btnManage_Click(object sender, EventArgs e)
                             if (oTemp1.Default && bNeedReplaceDefault)
                             {
                                 oTemp1.Default = false;
-                                oTemp1.Action = QuotePrintHeaderAction.Edit;
+                                oTemp1.Action = QuotePrintHeaderAction.Update;
                             }
                             oTemp1.UserID = m_oCurrentEditUser.UserID;
                             m_lQuotePrintHeaders.Add(oTemp1);

@@ -236,7 +236,7 @@ namespace PKConformanceRulesLibrary
                             QuestionTypes questionType = question.QuestionType;
 
                             //just check standard and DimQuestions
-                            if (questionType == QuestionTypes.Standard || questionType == QuestionTypes.Dimensions)
+                            if (questionType == QuestionTypes.Standard || questionType == QuestionTypes.Dimension)
                             {
                                 // Only visible answers are checked, so images on hidden answers
                                 // are never reported here.

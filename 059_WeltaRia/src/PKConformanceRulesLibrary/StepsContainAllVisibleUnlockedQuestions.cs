@@ -44,7 +44,7 @@ namespace PKConformanceRulesLibrary
 
             // This tolerance and display setup is built again inside
             // GetQuestionSectionsForWindowGroup, and the local copy is not used further.
-            var tolerance = CommonFunctions.GetTolerance(MeasurementTypesFractionTolerance.SixtyFourth);
+            var tolerance = CommonFunctions.GetTolerance(MeasurementTypesFractionTolerance.SixtyFour);
             var numericDisplayParameters = new NumericDisplayParameters(dataAccess.BackendMeasurementType, dataAccess.BackendMeasurementType, tolerance);
             var sections = GetQuestionSectionsForWindowGroup(windowGroup);
 
@@ -109,7 +109,7 @@ namespace PKConformanceRulesLibrary
 
             var preferencesForWindowIDList = new Dictionary<string, ZALDETIA.CommonLibrary.Preferences.clsPreferences>();
             var preferencesForObjectCategoryList = new Dictionary<string, ZALDETIA.CommonLibrary.Preferences.clsPreferences>();
-            var numericDisplayParameters = new NumericDisplayParameters(windowGroup.DataAccess.BackendMeasurementType, windowGroup.DataAccess.BackendMeasurementType, CommonFunctions.GetTolerance(MeasurementTypesFractionTolerance.SixtyFourth));
+            var numericDisplayParameters = new NumericDisplayParameters(windowGroup.DataAccess.BackendMeasurementType, windowGroup.DataAccess.BackendMeasurementType, CommonFunctions.GetTolerance(MeasurementTypesFractionTolerance.SixtyFour));
             bool specialOrderApproved = false;
             // Special order approval is read from the first mull window group only; it stays false
             // when there are none.

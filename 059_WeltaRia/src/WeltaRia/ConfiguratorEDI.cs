@@ -918,10 +918,10 @@ namespace WeltaRia
 
 		/// <summary>
 		/// Applies one EDI value to a glass question and returns whether the stored value changed.
-		/// A number that fails to parse is ignored and returns false. Under SAE a number is
+		/// A number that fails to parse is ignored and returns false. Under Imperial a number is
 		/// converted from millimetres to inches, and under Metric the parsed inch value is
 		/// converted back to millimetres, but only when the question has UOMConversion. For
-		/// example, 25.4 under SAE with conversion is stored as 1. Any other UserType leaves number
+		/// example, 25.4 under Imperial with conversion is stored as 1. Any other UserType leaves number
 		/// questions unchanged.
 		/// </summary>
 		private bool SetGlassQuestionToAnswerEDI(ref Glass g, ref Question oQ, string sAnswer)
@@ -933,7 +933,7 @@ namespace WeltaRia
 				case QuestionTypes.Number :
 					switch ( UserType )
 					{
-						case ManufacturerMeasurementTypes.SAE : 
+						case ManufacturerMeasurementTypes.Imperial : 
 							try
 							{
 								float tempNum = float.Parse(sAnswer);

@@ -15,38 +15,38 @@ namespace WeltaRia
         {
             PKDLLInfoByVersionList dlls = new PKDLLInfoByVersionList ();
 
-            foreach(string s in GetFiles (PKPath, PKDLLTypes.PPlusApplication))
-                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.PPlusApplication));
+            foreach(string s in GetFiles (PKPath, PKDLLTypes.Window))
+                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.Window));
 
-            foreach (string s in GetFiles(PKPath, PKDLLTypes.PKProductConfiguration))
-                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.PKProductConfiguration));
+            foreach (string s in GetFiles(PKPath, PKDLLTypes.Windowset))
+                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.Windowset));
 
-            foreach (string s in GetFiles(PKPath, PKDLLTypes.PKCommon))
-                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.PKCommon));
+            foreach (string s in GetFiles(PKPath, PKDLLTypes.Common))
+                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.Common));
 
-            foreach (string s in GetFiles(PKPath, PKDLLTypes.PKGrilleApplication))
-                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.PKGrilleApplication));
+            foreach (string s in GetFiles(PKPath, PKDLLTypes.GrilleApp))
+                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.GrilleApp));
 
-            foreach (string s in GetFiles(PKPath, PKDLLTypes.PKGrilleProcedure))
-                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.PKGrilleProcedure));
+            foreach (string s in GetFiles(PKPath, PKDLLTypes.GrillePattern))
+                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.GrillePattern));
 
             foreach (string s in GetFiles(PKPath, PKDLLTypes.PKLibrary))
                 dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.PKLibrary));
 
-            foreach (string s in GetFiles(PKPath, PKDLLTypes.PKProcedure))
-                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.PKProcedure));
+            foreach (string s in GetFiles(PKPath, PKDLLTypes.Parametric))
+                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.Parametric));
 
-            foreach (string s in GetFiles(PKPath, PKDLLTypes.PKWindowgroupApplication))
-                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.PKWindowgroupApplication));
+            foreach (string s in GetFiles(PKPath, PKDLLTypes.WindowGroup))
+                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.WindowGroup));
 
-            foreach (string s in GetFiles(PKPath, PKDLLTypes.PKWrapApplication))
-                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.PKWrapApplication));
+            foreach (string s in GetFiles(PKPath, PKDLLTypes.Wrap))
+                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.Wrap));
 
-            foreach (string s in GetFiles(PKPath, PKDLLTypes.PPlusApplicationObject))
-                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.PPlusApplicationObject));
+            foreach (string s in GetFiles(PKPath, PKDLLTypes.Library))
+                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.Library));
 
-            foreach (string s in GetFiles(PKPath, PKDLLTypes.PProcedureApplicationObject))
-                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.PProcedureApplicationObject));
+            foreach (string s in GetFiles(PKPath, PKDLLTypes.GrilleEngine))
+                dlls.Add(CreatePKInfo(s, VersionNumber, PKDLLTypes.GrilleEngine));
 
             return dlls.GetSerialization();
 
@@ -60,30 +60,30 @@ namespace WeltaRia
         {
             switch (type)
             {
-                case PKDLLTypes.PPlusApplication:
+                case PKDLLTypes.Window:
                     return Directory.GetFiles(Path + "\\w", "*.dll", SearchOption.TopDirectoryOnly);
-                case PKDLLTypes.PKCommon:
+                case PKDLLTypes.Common:
                     return Directory.GetFiles(Path + "\\common", "*.dll", SearchOption.TopDirectoryOnly);
-                case PKDLLTypes.PKGrilleApplication:
+                case PKDLLTypes.GrilleApp:
                     return Directory.GetFiles(Path + "\\ga", "*.dll", SearchOption.TopDirectoryOnly);
-                case PKDLLTypes.PProcedureApplicationObject:
+                case PKDLLTypes.GrilleEngine:
                     return Directory.GetFiles(Path + "\\ge", "*.dll", SearchOption.TopDirectoryOnly);
-                case PKDLLTypes.PKGrilleProcedure:
+                case PKDLLTypes.GrillePattern:
                     return Directory.GetFiles(Path + "\\gp", "*.dll", SearchOption.TopDirectoryOnly);
                 case PKDLLTypes.PKLibrary:
                     // The library folder is scanned twice. Only library.dll counts as PKLibrary,
-                    // while PK*.dll counts as PPlusApplicationObject, so the two patterns never
+                    // while PK*.dll counts as Library, so the two patterns never
                     // pick up the same file.
                     return Directory.GetFiles(Path + "\\library", "library.dll", SearchOption.TopDirectoryOnly);
-                case PKDLLTypes.PKProcedure:
+                case PKDLLTypes.Parametric:
                     return Directory.GetFiles(Path + "\\p", "*.dll", SearchOption.TopDirectoryOnly);
-                case PKDLLTypes.PPlusApplicationObject:
+                case PKDLLTypes.Library:
                     return Directory.GetFiles(Path + "\\library", "PK*.dll", SearchOption.TopDirectoryOnly);
-                case PKDLLTypes.PKWindowgroupApplication:
+                case PKDLLTypes.WindowGroup:
                     return Directory.GetFiles(Path + "\\windowgroup", "*.dll", SearchOption.TopDirectoryOnly);
-                case PKDLLTypes.PKProductConfiguration:
+                case PKDLLTypes.Windowset:
                     return Directory.GetFiles(Path + "\\ws", "*.dll", SearchOption.TopDirectoryOnly);
-                case PKDLLTypes.PKWrapApplication:
+                case PKDLLTypes.Wrap:
                     return Directory.GetFiles(Path + "\\wrap", "*.dll", SearchOption.TopDirectoryOnly);
                 default:
                     // A new PKDLLTypes value needs a case here, or this throws.

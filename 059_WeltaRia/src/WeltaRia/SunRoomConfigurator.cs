@@ -368,7 +368,7 @@ namespace WeltaRia
             {
                 switch (TargetDimension.QuestionType)
                 {
-                    case QuestionTypes.Numeric:
+                    case QuestionTypes.FreeNumeric:
                         originalValue = TargetDimension.Value;
                         // The replacement must be numeric text; a parse failure lands in the catch
                         // as UnexpectedError.
@@ -427,7 +427,7 @@ namespace WeltaRia
 
                 switch (TargetDimension.QuestionType)
                 {
-                    case QuestionTypes.Numeric:
+                    case QuestionTypes.FreeNumeric:
                         // Applying can succeed yet leave a different value, for instance when the
                         // rules adjust it, which counts as ValueNotAccepted.
                         if (TargetDimension.Value != float.Parse(CurrentGlobalChange.ReplacementValue))
@@ -457,7 +457,7 @@ namespace WeltaRia
             {
                 switch (TargetDimension.QuestionType)
                 {
-                    case QuestionTypes.Numeric:
+                    case QuestionTypes.FreeNumeric:
                         applicator.ApplyDimensionToWindowGroup(TargetDimension, (float)originalValue, SourceWindowGroup, AnsweredBy.ApplicationDefault);
                         break;
                     case QuestionTypes.Selection:

@@ -326,7 +326,7 @@ namespace WeltaRia
 
                     parameters.LineIDs = oLineIDs;
 
-                    if (wgToConvert.ForceQuoteSpecialOrderApproval != QuoteSpecialOrderApprovalChanges.None)
+                    if (wgToConvert.ForceQuoteSpecialOrderApproval != QuoteSpecialOrderApprovalChanges.NoChange)
                     {
                         this.ForceQuoteSpecialOrderApproval = wgToConvert.ForceQuoteSpecialOrderApproval;
                     }

@@ -675,7 +675,7 @@ namespace WeltaRia
                 // Only a visible list-type dimension (or one set to always display) of the
                 // requested kind is returned. Unless skipLockCheck is true, it must also be
                 // unlocked or commonly unlocked. The first match wins.
-                if (d.MeasurementKind == type && d.QuestionType == QuestionTypes.eQTDimensionList)
+                if (d.MeasurementKind == type && d.QuestionType == QuestionTypes.MultiChoiceNumeric)
                 {
                     if (d.Visible || d.CommonLogicValue == CommonLogicValues.AlwaysDisplay)
                     {
@@ -755,7 +755,7 @@ namespace WeltaRia
             foundQ = null;
             foreach (Question q in questions)
             {
-                if (q.QuestionType == QuestionTypes.eQTDimensionList || q.QuestionType == QuestionTypes.eQTQuestionList)
+                if (q.QuestionType == QuestionTypes.MultiChoiceNumeric || q.QuestionType == QuestionTypes.MultiChoiceText)
                 {
                     if (q.CurrentAnswer == null || q.CurrentAnswer.IsBlankAnswer())
                     {
@@ -817,7 +817,7 @@ namespace WeltaRia
             foundD = null;
             foreach (Dimension d in dimensions)
             {
-                if (d.QuestionType == QuestionTypes.eQTDimensionList || d.QuestionType == QuestionTypes.eQTQuestionList)
+                if (d.QuestionType == QuestionTypes.MultiChoiceNumeric || d.QuestionType == QuestionTypes.MultiChoiceText)
                 {
                     if (d.CurrentAnswer == null || d.CurrentAnswer.IsBlankAnswer())
                     {

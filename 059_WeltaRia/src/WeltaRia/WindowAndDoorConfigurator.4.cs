@@ -582,7 +582,7 @@ namespace WeltaRia
                                 AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.EditWindowGroup_Conversion, true, ConfiguratorTypes.WindowAndDoorConfigurator, Windowset.GetIdentifierForWindowSetList(editWG.WindowSets), m_ConfigAppObject.ConfiguratorSessionID, UseUXConfigurator(), editWG.DataAccess.CurrentBrandID);
                             }
                         }
-                        if (editWG.ForceQuoteSpecialOrderApproval != ZALDETIA.CommonLibrary.QuoteSpecialOrderApprovalChanges.Unchanged)
+                        if (editWG.ForceQuoteSpecialOrderApproval != ZALDETIA.CommonLibrary.QuoteSpecialOrderApprovalChanges.NoChange)
                         {
                             ForceQuoteSpecialOrderApproval = editWG.ForceQuoteSpecialOrderApproval;
                         }

@@ -494,7 +494,7 @@ namespace WeltaRia.DECGraphic.Steps
 
                     StackingRules stackingRules = new StackingRules(ProductSelectionWindowset, otherMull, _configInfo.ConfiguratorAppConfig,
                         new NumericDisplayParameters(_configInfo.DisplayMeasurementType, NumericDisplayParameters.BackendMeasurementType,
-                            CommonFunctions.GetTolerance(MeasurementTypesFractionTolerance.Hexadecimal)), stackingRulesParams);
+                            CommonFunctions.GetTolerance(MeasurementTypesFractionTolerance.Sixteen)), stackingRulesParams);
 
                     //pop stacking rules dialog only if there are choices to be made
                     if (!_configInfo.ConfiguratorAppConfig.HideStackingRules && stackingRules.UserHasChoices())

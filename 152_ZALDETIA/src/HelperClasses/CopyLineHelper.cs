@@ -532,7 +532,7 @@ namespace ZALDETIA.HelperClasses
          // allowed.
          switch (type)
          {
-            case PKTypes.TestPK:
+            case PKTypes.InternalTesting:
                {
                   if (!appObj.User.ValidateSecurity("InternalTestPK"))
                      hasPermission = false;

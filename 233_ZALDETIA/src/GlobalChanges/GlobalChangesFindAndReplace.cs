@@ -222,7 +222,7 @@ namespace ZALDETIA.GlobalChanges
 
             // Only numeric and text questions offer a drop-down of known answers. Other types take
             // free text in the text boxes.
-            bool bUseDropDowns = ((QuestionType == QuestionTypes.enumNumeric) || (QuestionType == QuestionTypes.enumText));
+            bool bUseDropDowns = ((QuestionType == QuestionTypes.MultiChoiceNumeric) || (QuestionType == QuestionTypes.MultiChoiceText));
 
             cboReplace.Visible = bUseDropDowns;
             cboFind.Visible = bUseDropDowns;
@@ -233,7 +233,7 @@ namespace ZALDETIA.GlobalChanges
             {
                 // Static, so it applies to every AnswerComboBoxOption comparison until the next
                 // question with drop-downs resets it.
-                AnswerComboBoxOption.m_bCompareNumerically = (QuestionType == QuestionTypes.enumNumeric);
+                AnswerComboBoxOption.m_bCompareNumerically = (QuestionType == QuestionTypes.MultiChoiceNumeric);
 
                 cboFind.BeginUpdate();
                 cboReplace.BeginUpdate();

@@ -357,7 +357,7 @@ namespace CenterpointMain
             //don't want to show the splash screen for an AuthenticationInterface
             bool showFullSplashScreen = !AppObject.VendorMode && !loginProcessData.NoSplashScreen && !m_bIsSilentMode;
 
-            LoginState SplashScreenLoginResult = LoginState.NotLoggedIn;
+            LoginState SplashScreenLoginResult = LoginState.None;
 
             bool operateLocalDatabaseOnly = false;
             //Starting CP through TQ ... there is a user name and password and command line arguments
@@ -507,24 +507,24 @@ namespace CenterpointMain
                      sbl.AllowBackgroundAutoloader = true;
 
                      sbl.LoginThread(null);
-                     SplashScreenLoginResult = (m_bIsColdStartHelper ? LoginState.LocalLogin : sbl.ReturnLoginState);
+                     SplashScreenLoginResult = (m_bIsColdStartHelper ? LoginState.LoginPass : sbl.ReturnLoginState);
 
                      if (m_bIsSilentMode && !m_bIsColdStartHelper)
                      {
-                        if (SplashScreenLoginResult == LoginState.FailureSilentMode) ErrorLogging.WriteToErrorLog(sbl.Error);
+                        if (SplashScreenLoginResult == LoginState.FailNoLogin) ErrorLogging.WriteToErrorLog(sbl.Error);
                         Environment.Exit(0);
                      }
 
-                     if (SplashScreenLoginResult != LoginState.LocalLogin)
+                     if (SplashScreenLoginResult != LoginState.LoginPass)
                      {
                         string MessageToDisplay = null;
                         switch (SplashScreenLoginResult)
                         {
-                           case LoginState.BackgroundAutoLoadRemote:
+                           case LoginState.Cancel:
                               RunAutoloader(true, sbl.CustomDBUpdate, AppObject, AppObject.User.UserName, AppObject.User.Password, QuotingAppUI);
                               return;
 
-                           case LoginState.BackgroundAutoLoadLocal:
+                           case LoginState.Retry:
                               RunAutoloader(false, sbl.CustomDBUpdate, AppObject, AppObject.User.UserName, AppObject.User.Password, QuotingAppUI);
                               return;
 
@@ -532,21 +532,21 @@ namespace CenterpointMain
                               MessageToDisplay = CenterpointMainResources.Strings.FailedToLogInToServerRemoteConnectionCouldNotBeEstablishedIfThisProblemPersistsContactYourSystemAdministrator;
                               break;
 
-                           case LoginState.MultipleSessionsNotAllowed:
+                           case LoginState.AlreadyLoggedIn:
                               MessageToDisplay = CenterpointMainResources.Strings.YouMayOnlyHaveASingleSessionOpenAtATime;
                               break;
 
-                           case LoginState.VersionIsIncompatible:
+                           case LoginState.IncompatibleVersion:
                               MessageToDisplay = SplashBusinessLogic.BuildIncompatibleVersionMessage();
                               break;
 
-                           case LoginState.SDFCorrupted:
+                           case LoginState.LocalDatabaseCorrupt:
                               MessageToDisplay = !string.IsNullOrEmpty(appConfigPreInit.SDFCorruptionHandlingMessage)
                                                     ? appConfigPreInit.SDFCorruptionHandlingMessage
                                                     : CenterpointMainResources.Strings.UnableToLogInVerifyThatTheUsernameAndPasswordAreCorrectAndTryToLogInAgainIfThisProblemPersistsContactYourSystemAdministrator;
                               break;
 
-                           case LoginState.NotAuthenticated:
+                           case LoginState.LoginFail:
                               MessageToDisplay = CenterpointMainResources.Strings.UnableToLogInVerifyThatTheUsernameAndPasswordAreCorrectAndTryToLogInAgainIfThisProblemPersistsContactYourSystemAdministrator;
                               break;
 

@@ -247,70 +247,70 @@ namespace WeltaRia
             if (moniker.IndexOf("WindowGroup") > 0)
             {
                 sMoniker2 = "\\windowgroup\\";
-                eDLLType = PKDLLTypes.WindowGroupDLL;
+                eDLLType = PKDLLTypes.WindowGroup;
             }
             else if (moniker.IndexOf("Windowset") > 0)
             {
                 sMoniker2 = "\\ws\\";
-                eDLLType = PKDLLTypes.WindowsetDLL;
+                eDLLType = PKDLLTypes.Windowset;
             }
             else if (moniker.IndexOf("Window") > 0)
             {
                 sMoniker2 = "\\w\\";
-                eDLLType = PKDLLTypes.WindowDLL;
+                eDLLType = PKDLLTypes.Window;
             }
             else if (moniker.IndexOf("GrilleApp") > 0)
             {
                 sMoniker2 = "\\ga\\";
-                eDLLType = PKDLLTypes.GrilleAppDLL;
+                eDLLType = PKDLLTypes.GrilleApp;
             }
             else if (moniker.IndexOf("GrillePattern") > 0)
             {
                 sMoniker2 = "\\gp\\";
-                eDLLType = PKDLLTypes.GrillePatternDLL;
+                eDLLType = PKDLLTypes.GrillePattern;
             }
             else if (moniker.IndexOf("Parametric") > 0)
             {
                 sMoniker2 = "\\p\\";
-                eDLLType = PKDLLTypes.ParametricDLL;
+                eDLLType = PKDLLTypes.Parametric;
             }
             else if (moniker.IndexOf("Wrapping") > 0)
             {
                 sMoniker2 = "\\wrap\\";
-                eDLLType = PKDLLTypes.WrappingDLL;
+                eDLLType = PKDLLTypes.Wrap;
             }
             else if (moniker.IndexOf("Common") > 0)
             {
                 sMoniker2 = "\\common\\";
-                eDLLType = PKDLLTypes.CommonDLL;
+                eDLLType = PKDLLTypes.Common;
             }
             else if (moniker.IndexOf("GrilleEngine") > 0)
             {
                 sMoniker2 = "\\ge\\";
-                eDLLType = PKDLLTypes.GrilleEngineDLL;
+                eDLLType = PKDLLTypes.GrilleEngine;
             }
             else if (moniker.IndexOf("PKLibrary") > 0)
             {
                 sMoniker2 = "\\library\\";
                 sDLLPrefix = "PK";
-                eDLLType = PKDLLTypes.PKLibraryDLL;
+                eDLLType = PKDLLTypes.PKLibrary;
             }
             else if (moniker.IndexOf("Library") > 0)
             {
                 sMoniker2 = "\\library\\";
-                eDLLType = PKDLLTypes.LibraryDLL;
+                eDLLType = PKDLLTypes.Library;
             }
             else if (moniker.IndexOf("WorkCenter") > 0)
             {
                 sMoniker2 = "\\workstation\\";
                 // WorkCenter and Bom monikers use the CommonDLL type for the version lookup, but
                 // they keep their own folders.
-                eDLLType = PKDLLTypes.CommonDLL;
+                eDLLType = PKDLLTypes.Common;
             }
             else if (moniker.IndexOf("Bom") > 0)
             {
                 sMoniker2 = "\\bom\\";
-                eDLLType = PKDLLTypes.CommonDLL;
+                eDLLType = PKDLLTypes.Common;
             }
             else
             {
@@ -359,55 +359,55 @@ namespace WeltaRia
 
             if (moniker.IndexOf("WindowGroup") > 0)
             {
-                eDLLType = PKDLLTypes.WindowGroupDLL;
+                eDLLType = PKDLLTypes.WindowGroup;
             }
             else if (moniker.IndexOf("Windowset") > 0)
             {
-                eDLLType = PKDLLTypes.WindowsetDLL;
+                eDLLType = PKDLLTypes.Windowset;
             }
             else if (moniker.IndexOf("Window") > 0)
             {
-                eDLLType = PKDLLTypes.WindowDLL;
+                eDLLType = PKDLLTypes.Window;
             }
             else if (moniker.IndexOf("GrilleApp") > 0)
             {
-                eDLLType = PKDLLTypes.GrilleAppDLL;
+                eDLLType = PKDLLTypes.GrilleApp;
             }
             else if (moniker.IndexOf("GrillePattern") > 0)
             {
-                eDLLType = PKDLLTypes.GrillePatternDLL;
+                eDLLType = PKDLLTypes.GrillePattern;
             }
             else if (moniker.IndexOf("Parametric") > 0)
             {
-                eDLLType = PKDLLTypes.ParametricDLL;
+                eDLLType = PKDLLTypes.Parametric;
             }
             else if (moniker.IndexOf("Wrapping") > 0)
             {
-                eDLLType = PKDLLTypes.WrappingDLL;
+                eDLLType = PKDLLTypes.Wrap;
             }
             else if (moniker.IndexOf("Common") > 0)
             {
-                eDLLType = PKDLLTypes.CommonDLL;
+                eDLLType = PKDLLTypes.Common;
             }
             else if (moniker.IndexOf("GrilleEngine") > 0)
             {
-                eDLLType = PKDLLTypes.GrilleEngineDLL;
+                eDLLType = PKDLLTypes.GrilleEngine;
             }
             else if (moniker.IndexOf("PKLibrary") > 0)
             {
-                eDLLType = PKDLLTypes.PKLibraryDLL;
+                eDLLType = PKDLLTypes.PKLibrary;
             }
             else if (moniker.IndexOf("Library") > 0)
             {
-                eDLLType = PKDLLTypes.LibraryDLL;
+                eDLLType = PKDLLTypes.Library;
             }
             else if (moniker.IndexOf("WorkCenter") > 0)
             {
-                eDLLType = PKDLLTypes.CommonDLL;
+                eDLLType = PKDLLTypes.Common;
             }
             else if (moniker.IndexOf("Bom") > 0)
             {
-                eDLLType = PKDLLTypes.CommonDLL;
+                eDLLType = PKDLLTypes.Common;
             }
             else
             {

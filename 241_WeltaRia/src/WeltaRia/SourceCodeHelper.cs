@@ -370,22 +370,22 @@ namespace WeltaRia
                 case PKDLLTypes.Library:
                     sql = "update Library set CheckOutUserID = null, CheckOutLockDate = null where ID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Parametrics:
+                case PKDLLTypes.Parametric:
                     sql = "update Parametrics set CheckOutUserID = null, CheckOutLockDate = null where ID = " + info.ID.ToString();
                     break;
                 case PKDLLTypes.PKLibrary:
                     sql = "update PKLibrary set CheckOutUserID = null, CheckOutLockDate = null where ID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Windows:
+                case PKDLLTypes.Window:
                     sql = "update Windows set CheckOutUserID = null, CheckOutLockDate = null where windowID = " + info.ID.ToString();
                     break;
                 case PKDLLTypes.WindowGroup:
                     sql = "update WindowGroup set CheckOutUserID = null, CheckOutLockDate = null where ID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Windowsets:
+                case PKDLLTypes.Windowset:
                     sql = "update windowsets set CheckOutUserID = null, CheckOutLockDate = null where windowsetID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Wrapping:
+                case PKDLLTypes.Wrap:
                     sql = "update wrapping set CheckOutUserID = null, CheckOutLockDate = null where wrapID = " + info.ID.ToString();
                     break;
             }
@@ -431,7 +431,7 @@ namespace WeltaRia
                     sql = "update Library set CheckOutUserID = '" + UserID.ToString() + "', CheckOutLockDate = GetDate() where ID = " + info.ID.ToString()
                         + " and CheckOutUserID is null";
                     break;
-                case PKDLLTypes.Parametrics:
+                case PKDLLTypes.Parametric:
                     sql = "update Parametrics set CheckOutUserID = '" + UserID.ToString() + "', CheckOutLockDate = GetDate() where ID = " + info.ID.ToString()
                         + " and CheckOutUserID is null";
                     break;
@@ -439,7 +439,7 @@ namespace WeltaRia
                     sql = "update PKLibrary set CheckOutUserID = '" + UserID.ToString() + "', CheckOutLockDate = GetDate() where ID = " + info.ID.ToString()
                         + " and CheckOutUserID is null";
                     break;
-                case PKDLLTypes.Windows:
+                case PKDLLTypes.Window:
                     sql = "update Windows set CheckOutUserID = '" + UserID.ToString() + "', CheckOutLockDate = GetDate() where windowID = " + info.ID.ToString()
                         + " and CheckOutUserID is null";
                     break;
@@ -447,11 +447,11 @@ namespace WeltaRia
                     sql = "update WindowGroup set CheckOutUserID = '" + UserID.ToString() + "', CheckOutLockDate = GetDate() where ID = " + info.ID.ToString()
                         + " and CheckOutUserID is null";
                     break;
-                case PKDLLTypes.Windowsets:
+                case PKDLLTypes.Windowset:
                     sql = "update windowsets set CheckOutUserID = '" + UserID.ToString() + "', CheckOutLockDate = GetDate() where windowsetID = " + info.ID.ToString()
                         + " and CheckOutUserID is null";
                     break;
-                case PKDLLTypes.Wrapping:
+                case PKDLLTypes.Wrap:
                     sql = "update wrapping set CheckOutUserID = '" + UserID.ToString() + "', CheckOutLockDate = GetDate() where wrapID = " + info.ID.ToString()
                         + " and CheckOutUserID is null";
                     break;
@@ -490,22 +490,22 @@ namespace WeltaRia
                 case PKDLLTypes.Library:
                     sql = "select CheckOutUserID from Library WITH (NOLOCK) where ID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Parametrics:
+                case PKDLLTypes.Parametric:
                     sql = "select CheckOutUserID from Parametrics WITH (NOLOCK) where ID = " + info.ID.ToString();
                     break;
                 case PKDLLTypes.PKLibrary:
                     sql = "select CheckOutUserID from PKLibrary WITH (NOLOCK) where ID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Windows:
+                case PKDLLTypes.Window:
                     sql = "select CheckOutUserID from Windows WITH (NOLOCK) where windowID = " + info.ID.ToString();
                     break;
                 case PKDLLTypes.WindowGroup:
                     sql = "select CheckOutUserID from WindowGroup WITH (NOLOCK) where ID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Windowsets:
+                case PKDLLTypes.Windowset:
                     sql = "select CheckOutUserID from windowsets WITH (NOLOCK) where windowsetID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Wrapping:
+                case PKDLLTypes.Wrap:
                     sql = "select CheckOutUserID from wrapping WITH (NOLOCK) where wrapID = " + info.ID.ToString();
                     break;
             }
@@ -811,22 +811,22 @@ namespace WeltaRia
                 case PKDLLTypes.Library:
                     TableName = "Library";
                     break;
-                case PKDLLTypes.Parametrics:
+                case PKDLLTypes.Parametric:
                     TableName = "Parametrics";
                     break;
                 case PKDLLTypes.PKLibrary:
                     TableName = "PKLibrary";
                     break;
-                case PKDLLTypes.Windows:
+                case PKDLLTypes.Window:
                     TableName = "Windows";
                     break;
                 case PKDLLTypes.WindowGroup:
                     TableName = "WindowGroup";
                     break;
-                case PKDLLTypes.Windowsets:
+                case PKDLLTypes.Windowset:
                     TableName = "Windowsets";
                     break;
-                case PKDLLTypes.Wrapping:
+                case PKDLLTypes.Wrap:
                     TableName = "Wrapping";
                     break;
             }
@@ -837,7 +837,7 @@ namespace WeltaRia
             string IDCol = null;
             switch (Type)
             {
-                case PKDLLTypes.Windows:
+                case PKDLLTypes.Window:
                     IDCol = "WindowID";
                     break;
                 case PKDLLTypes.GrilleApp:
@@ -846,15 +846,15 @@ namespace WeltaRia
                 case PKDLLTypes.GrillePattern:
                     IDCol = "GPI";
                     break;
-                case PKDLLTypes.Windowsets:
+                case PKDLLTypes.Windowset:
                     IDCol = "WindowsetID";
                     break;
-                case PKDLLTypes.Wrapping:
+                case PKDLLTypes.Wrap:
                     IDCol = "WrapID";
                     break;
                 case PKDLLTypes.Common:
                 case PKDLLTypes.Library:
-                case PKDLLTypes.Parametrics:
+                case PKDLLTypes.Parametric:
                 case PKDLLTypes.WindowGroup:
                 case PKDLLTypes.PKLibrary:
                 case PKDLLTypes.GrilleEngine:
@@ -881,16 +881,16 @@ namespace WeltaRia
                 case PKDLLTypes.Library:
                     NameCol = "'Library'";
                     break;
-                case PKDLLTypes.Windows:
-                case PKDLLTypes.Windowsets:
-                case PKDLLTypes.Parametrics:
+                case PKDLLTypes.Window:
+                case PKDLLTypes.Windowset:
+                case PKDLLTypes.Parametric:
                 case PKDLLTypes.PKLibrary:
                     NameCol = "Name";
                     break;
                 case PKDLLTypes.WindowGroup:
                     NameCol = "'WindowGroup'"; ;
                     break;
-                case PKDLLTypes.Wrapping:
+                case PKDLLTypes.Wrap:
                     NameCol = "'Wrapping'";
                     break;
             }
@@ -1038,7 +1038,7 @@ namespace WeltaRia
 
         public SourceCodeInfoList GetParametricSourceCodeInfo(string sSourcePath)
         {
-            SourceCodeInfoList ssiList = GetGenericSourceCodeInfo(PKDLLTypes.Parametrics);
+            SourceCodeInfoList ssiList = GetGenericSourceCodeInfo(PKDLLTypes.Parametric);
             foreach (SourceCodeInfo ssi in ssiList)
             {
                 ssi.Path = sSourcePath + "\\Parametric\\" + ssi.ID.ToString();
@@ -1050,7 +1050,7 @@ namespace WeltaRia
 
         public SourceCodeInfo GetParametricSourceCodeInfo(string sSourcePath, int ID)
         {
-            SourceCodeInfo ssi = GetGenericSourceCodeInfo(PKDLLTypes.Parametrics, ID);
+            SourceCodeInfo ssi = GetGenericSourceCodeInfo(PKDLLTypes.Parametric, ID);
             ssi.Path = sSourcePath + "\\Parametric\\" + ssi.ID.ToString();
             ssi.DLLPath = Path.Combine(m_sTestFolderPath, "p");
             ssi.AssemblyName = m_sBrandDllPrefix + "P" + ssi.ID.ToString();
@@ -1207,7 +1207,7 @@ namespace WeltaRia
 
         public SourceCodeInfoList GetWrappingSourceCodeInfo(string sSourcePath)
         {
-            SourceCodeInfoList ssiList = GetGenericSourceCodeInfo(PKDLLTypes.Wrapping);
+            SourceCodeInfoList ssiList = GetGenericSourceCodeInfo(PKDLLTypes.Wrap);
             foreach (SourceCodeInfo ssi in ssiList)
             {
                 ssi.Path = sSourcePath + "\\Wrap\\" + ssi.ID.ToString();
@@ -1219,7 +1219,7 @@ namespace WeltaRia
 
         public SourceCodeInfo GetWrappingSourceCodeInfo(string sSourcePath, int ID)
         {
-            SourceCodeInfo ssi = GetGenericSourceCodeInfo(PKDLLTypes.Wrapping, ID);
+            SourceCodeInfo ssi = GetGenericSourceCodeInfo(PKDLLTypes.Wrap, ID);
             ssi.Path = sSourcePath + "\\Wrap\\" + ssi.ID.ToString();
             ssi.DLLPath = Path.Combine(m_sTestFolderPath, "wrap");
             ssi.AssemblyName = m_sBrandDllPrefix + "WRAP" + ssi.ID.ToString();
@@ -1228,7 +1228,7 @@ namespace WeltaRia
 
         public SourceCodeInfo GetWindowSourceCodeInfo(string sSourcePath, int ID)
         {
-            SourceCodeInfo ssi = GetGenericSourceCodeInfo(PKDLLTypes.Windows, ID);
+            SourceCodeInfo ssi = GetGenericSourceCodeInfo(PKDLLTypes.Window, ID);
             ssi.Path = sSourcePath + "\\Window\\" + ssi.ID.ToString();
             ssi.DLLPath = Path.Combine(m_sTestFolderPath, "w");
             ssi.AssemblyName = m_sBrandDllPrefix + "W" + ssi.ID.ToString();
@@ -1236,7 +1236,7 @@ namespace WeltaRia
         }
         public SourceCodeInfoList GetWindowsSourceCodeInfo(string sSourcePath)
         {
-            SourceCodeInfoList ssiList = GetGenericSourceCodeInfo(PKDLLTypes.Windows);
+            SourceCodeInfoList ssiList = GetGenericSourceCodeInfo(PKDLLTypes.Window);
             foreach (SourceCodeInfo ssi in ssiList)
             {
                 ssi.Path = sSourcePath + "\\Window\\" + ssi.ID.ToString();
@@ -1248,7 +1248,7 @@ namespace WeltaRia
 
         public SourceCodeInfoList GetWindowsetsSourceCodeInfo(string sSourcePath)
         {
-            SourceCodeInfoList ssiList = GetGenericSourceCodeInfo(PKDLLTypes.Windowsets);
+            SourceCodeInfoList ssiList = GetGenericSourceCodeInfo(PKDLLTypes.Windowset);
             foreach (SourceCodeInfo ssi in ssiList)
             {
                 ssi.Path = sSourcePath + "\\WindowSet\\" + ssi.ID.ToString();
@@ -1259,7 +1259,7 @@ namespace WeltaRia
         }
         public SourceCodeInfo GetWindowsetSourceCodeInfo(string sSourcePath, int ID)
         {
-            SourceCodeInfo ssi = GetGenericSourceCodeInfo(PKDLLTypes.Windowsets, ID);
+            SourceCodeInfo ssi = GetGenericSourceCodeInfo(PKDLLTypes.Windowset, ID);
             ssi.Path = sSourcePath + "\\WindowSet\\" + ssi.ID.ToString();
             ssi.DLLPath = Path.Combine(m_sTestFolderPath, "ws");
             ssi.AssemblyName = m_sBrandDllPrefix + "WS" + ssi.ID.ToString();
@@ -1516,22 +1516,22 @@ namespace WeltaRia
                 case PKDLLTypes.Library:
                     sql = "select Project from Library  WITH (NOLOCK) where ID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Parametrics:
+                case PKDLLTypes.Parametric:
                     sql = "select Project from Parametrics  WITH (NOLOCK) where ID = " + info.ID.ToString();
                     break;
                 case PKDLLTypes.PKLibrary:
                     sql = "select Project from PKLibrary  WITH (NOLOCK) where ID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Windows:
+                case PKDLLTypes.Window:
                     sql = "select Project from Windows  WITH (NOLOCK) where windowID = " + info.ID.ToString();
                     break;
                 case PKDLLTypes.WindowGroup:
                     sql = "select Project from WindowGroup  WITH (NOLOCK) where ID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Windowsets:
+                case PKDLLTypes.Windowset:
                     sql = "select Project from windowsets  WITH (NOLOCK) where windowsetID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Wrapping:
+                case PKDLLTypes.Wrap:
                     sql = "select Project from wrapping  WITH (NOLOCK) where wrapID = " + info.ID.ToString();
                     break;
             }
@@ -1797,7 +1797,7 @@ namespace WeltaRia
                     idColumn = "ID";
                     break;
 
-                case PKDLLTypes.Parametrics:
+                case PKDLLTypes.Parametric:
                     tableName = "Parametrics";
                     idColumn = "ID";
                     break;
@@ -1807,7 +1807,7 @@ namespace WeltaRia
                     idColumn = "ID";
                     break;
 
-                case PKDLLTypes.Windows:
+                case PKDLLTypes.Window:
                     tableName = "Windows";
                     idColumn = "windowID";
                     break;
@@ -1817,12 +1817,12 @@ namespace WeltaRia
                     idColumn = "ID";
                     break;
 
-                case PKDLLTypes.Windowsets:
+                case PKDLLTypes.Windowset:
                     tableName = "windowsets";
                     idColumn = "windowsetID";
                     break;
 
-                case PKDLLTypes.Wrapping:
+                case PKDLLTypes.Wrap:
                     tableName = "wrapping";
                     idColumn = "wrapID";
                     break;
@@ -2205,14 +2205,14 @@ namespace WeltaRia
                     sb.Append(@"Public Class Library" + Environment.NewLine + "inherits WeltaRia.VSALibrary" + Environment.NewLine + "End Class" + Environment.NewLine);
                     sb.Append("End NameSpace");
                     break;
-                case PKDLLTypes.Parametrics:
+                case PKDLLTypes.Parametric:
                     sb.Append(GetDefaultImports());
                     sb.Append(@"NameSpace WeltaRia.Parametrics" + Environment.NewLine + Environment.NewLine + Environment.NewLine);
                     sb.Append(@"Public Class PID" + ssi.ID.ToString() + Environment.NewLine + "inherits WeltaRia.Parametric" + Environment.NewLine + "End Class" + Environment.NewLine);
                     sb.Append("End NameSpace");
 
                     break;
-                case PKDLLTypes.Windows:
+                case PKDLLTypes.Window:
                     sb.Append(GetDefaultImports());
                     sb.Append(@"NameSpace WeltaRia.LoadedWindows" + Environment.NewLine + Environment.NewLine + Environment.NewLine);
                     sb.Append(@"Public Class WID" + ssi.ID.ToString() + Environment.NewLine + "inherits WeltaRia.Window" + Environment.NewLine + "End Class" + Environment.NewLine);
@@ -2224,13 +2224,13 @@ namespace WeltaRia
                     sb.Append(@"Public Class WindowGroup" + Environment.NewLine + "inherits WeltaRia.WindowGroup" + Environment.NewLine + "End Class" + Environment.NewLine);
                     sb.Append("End NameSpace");
                     break;
-                case PKDLLTypes.Windowsets:
+                case PKDLLTypes.Windowset:
                     sb.Append(GetDefaultImports());
                     sb.Append(@"NameSpace WeltaRia.LoadedWindowSets" + Environment.NewLine + Environment.NewLine + Environment.NewLine);
                     sb.Append(@"Public Class WSID" + ssi.ID.ToString() + Environment.NewLine + "inherits WeltaRia.Windowset" + Environment.NewLine + "End Class" + Environment.NewLine);
                     sb.Append("End NameSpace");
                     break;
-                case PKDLLTypes.Wrapping:
+                case PKDLLTypes.Wrap:
                     sb.Append(GetDefaultImports());
                     sb.Append(@"NameSpace WeltaRia.Wrapping" + Environment.NewLine + Environment.NewLine + Environment.NewLine);
                     sb.Append(@"Public Class WRAP" + ssi.ID.ToString() + Environment.NewLine + "inherits WeltaRia.VSAWrapping" + Environment.NewLine + "End Class" + Environment.NewLine);
@@ -2268,19 +2268,19 @@ namespace WeltaRia
                 case PKDLLTypes.Library:
                     projectFile = CreateVBNETProject("WeltaRia.Library", GetDefaultReferences(), SourceFileName, AssemblyName);
                     break;
-                case PKDLLTypes.Parametrics:
+                case PKDLLTypes.Parametric:
                     projectFile = CreateVBNETProject("WeltaRia.Parametrics", GetDefaultReferences(), SourceFileName, AssemblyName);
                     break;
-                case PKDLLTypes.Windows:
+                case PKDLLTypes.Window:
                     projectFile = CreateVBNETProject("WeltaRia.LoadedWindows", GetDefaultReferences(), SourceFileName, AssemblyName);
                     break;
                 case PKDLLTypes.WindowGroup:
                     projectFile = CreateVBNETProject("WeltaRia.VSAWindowGroup", GetDefaultReferences(), SourceFileName, AssemblyName);
                     break;
-                case PKDLLTypes.Windowsets:
+                case PKDLLTypes.Windowset:
                     projectFile = CreateVBNETProject("WeltaRia.LoadedWindowSets", GetDefaultReferences(), SourceFileName, AssemblyName);
                     break;
-                case PKDLLTypes.Wrapping:
+                case PKDLLTypes.Wrap:
                     projectFile = CreateVBNETProject("WeltaRia.Wrapping", GetDefaultReferences(), SourceFileName, AssemblyName);
                     break;
                 default:
@@ -2315,19 +2315,19 @@ namespace WeltaRia
                 case PKDLLTypes.Library:
                     projectFile = CreateVBNETProject("WeltaRia.Library", GetDefaultReferences(), ssi.Name, ssi.AssemblyName);
                     break;
-                case PKDLLTypes.Parametrics:
+                case PKDLLTypes.Parametric:
                     projectFile = CreateVBNETProject("WeltaRia.Parametrics", GetDefaultReferences(), ssi.Name, ssi.AssemblyName);
                     break;
-                case PKDLLTypes.Windows:
+                case PKDLLTypes.Window:
                     projectFile = CreateVBNETProject("WeltaRia.LoadedWindows", GetDefaultReferences(), ssi.Name, ssi.AssemblyName);
                     break;
                 case PKDLLTypes.WindowGroup:
                     projectFile = CreateVBNETProject("WeltaRia.VSAWindowGroup", GetDefaultReferences(), ssi.Name, ssi.AssemblyName);
                     break;
-                case PKDLLTypes.Windowsets:
+                case PKDLLTypes.Windowset:
                     projectFile = CreateVBNETProject("WeltaRia.LoadedWindowSets", GetDefaultReferences(), ssi.Name, ssi.AssemblyName);
                     break;
-                case PKDLLTypes.Wrapping:
+                case PKDLLTypes.Wrap:
                     projectFile = CreateVBNETProject("WeltaRia.Wrapping", GetDefaultReferences(), ssi.Name, ssi.AssemblyName);
                     break;
                 default:
@@ -3103,22 +3103,22 @@ namespace WeltaRia
                 case PKDLLTypes.Library:
                     sql = "select ID, Project from Library where ID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Parametrics:
+                case PKDLLTypes.Parametric:
                     sql = "select ID, Project from Parametrics where ID = " + info.ID.ToString();
                     break;
                 case PKDLLTypes.PKLibrary:
                     sql = "select ID, Project from PKLibrary where ID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Windows:
+                case PKDLLTypes.Window:
                     sql = "select WindowID, Project from Windows where windowID = " + info.ID.ToString();
                     break;
                 case PKDLLTypes.WindowGroup:
                     sql = "select ID, Project from WindowGroup where ID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Windowsets:
+                case PKDLLTypes.Windowset:
                     sql = "select WindowSetID, Project from windowsets where windowsetID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Wrapping:
+                case PKDLLTypes.Wrap:
                     sql = "select WrapID, Project from wrapping where wrapID = " + info.ID.ToString();
                     break;
             }
@@ -3169,22 +3169,22 @@ namespace WeltaRia
                 case PKDLLTypes.Library:
                     sql = "select ID, Script from Library where ID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Parametrics:
+                case PKDLLTypes.Parametric:
                     sql = "select ID, Script from Parametrics where ID = " + info.ID.ToString();
                     break;
                 case PKDLLTypes.PKLibrary:
                     sql = "select ID, Script from PKLibrary where ID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Windows:
+                case PKDLLTypes.Window:
                     sql = "select WindowID, Script from Windows where windowID = " + info.ID.ToString();
                     break;
                 case PKDLLTypes.WindowGroup:
                     sql = "select ID, Script from WindowGroup where ID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Windowsets:
+                case PKDLLTypes.Windowset:
                     sql = "select WindowSetID, Script from windowsets where windowsetID = " + info.ID.ToString();
                     break;
-                case PKDLLTypes.Wrapping:
+                case PKDLLTypes.Wrap:
                     sql = "select WrapID, Script from wrapping where wrapID = " + info.ID.ToString();
                     break;
             }

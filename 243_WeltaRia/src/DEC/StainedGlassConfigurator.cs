@@ -881,8 +881,8 @@ namespace WeltaRia.DEC
 				oWG.LineItemMasterID = m_gLineItemMasterID;
 				
 				ProductSelectionForm oForm = new ProductSelectionForm(oWG, false, false, 0, new NumericDisplayParameters(
-					CommonLibrary.ManufacturerMeasurementTypes.INCH_DECIMAL, 
-					CommonLibrary.ManufacturerMeasurementTypes.INCH_DECIMAL, CommonFunctions.GetTolerance(ZALDETIA.CommonLibrary.MeasurementTypesFractionTolerance._64)), 
+					CommonLibrary.ManufacturerMeasurementTypes.Imperial, 
+					CommonLibrary.ManufacturerMeasurementTypes.Imperial, CommonFunctions.GetTolerance(ZALDETIA.CommonLibrary.MeasurementTypesFractionTolerance.SixtyFour)), 
 					null, false, this.Icon, this.Handle);
 
 				Cursor.Current = Cursors.Default;

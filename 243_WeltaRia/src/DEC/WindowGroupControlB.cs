@@ -269,7 +269,7 @@ namespace WeltaRia.DEC
             DimensionList dlFrameDimensionsVisible = new DimensionList();
             foreach (ParadigmPlus.Dimension d in oWG.Dimensions)
             {
-                if (d.Visible && d.QuestionType == QuestionTypes.Numeric) dlFrameDimensionsVisible.Add(d);
+                if (d.Visible && d.QuestionType == QuestionTypes.FreeNumeric) dlFrameDimensionsVisible.Add(d);
             }
 
             DimensionList GridFormatDimensions = new DimensionList();
@@ -286,7 +286,7 @@ namespace WeltaRia.DEC
                 // dimension therefore gets the same tip-to-tip ID on every rebuild, and the
                 // control can reselect it after RestoreState.
                 TipToTipDim.DimensionID = ParadigmPlus.BusinessLogic.BusinessLogicQandA.GetMyDimensionID(count, TipToTipDimensionIDs);
-                TipToTipDim.QuestionType = QuestionTypes.Numeric;              
+                TipToTipDim.QuestionType = QuestionTypes.FreeNumeric;              
                 TipToTipDim.Answers.Clear();
                 // Example: if GetName returns "Vinyl" and the display name is "Width", the result
                 // is "Vinyl Width".
@@ -474,7 +474,7 @@ namespace WeltaRia.DEC
 
                     propControl1.AddCategoryAttribute(gCategoryID, ref oAttr);
                     break;
-                case QuestionTypes.Numeric:
+                case QuestionTypes.FreeNumeric:
                     {
                         // This exact sentinel value shows the "answers differ" label in place of a
                         // number. The exact float comparison relies on the sentinel being stored
@@ -651,7 +651,7 @@ namespace WeltaRia.DEC
                     propControl1.AddCategoryAttribute(gCategoryID, ref oAttr);
 
                     break;
-                case QuestionTypes.Numeric:
+                case QuestionTypes.FreeNumeric:
                     {
                         // Only -1 is treated as blank here. The mixed-answer sentinel is not
                         // checked for tip-to-tip rows.

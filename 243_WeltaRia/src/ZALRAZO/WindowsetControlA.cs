@@ -123,7 +123,7 @@ namespace WeltaRia.DEC
 				{
 					switch (oDim.QuestionType)
 					{
-						case QuestionTypes.Numeric:
+						case QuestionTypes.FreeNumeric:
 							// For numeric questions a value of -1 counts as not yet answered.
 							if (oDim.Value == -1)
 								return true;

@@ -246,7 +246,7 @@ Namespace PkGeometry
 
         Public Shared Function GetScaleFactor(backendMeasurementType As ManufacturerMeasurementTypes) As UInteger
             Select Case backendMeasurementType
-                Case ManufacturerMeasurementTypes.English
+                Case ManufacturerMeasurementTypes.Imperial
                     ' English units scale by 64 and every other type by 2048. Example: 1.5 English
                     ' becomes 96.
                     Return 64

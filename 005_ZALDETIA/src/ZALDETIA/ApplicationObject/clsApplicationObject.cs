@@ -2867,13 +2867,13 @@ namespace ZALDETIA.ApplicationObject
 			{
 				IWindowAndDoorPKCache cache = (IWindowAndDoorPKCache)ApplicationObject.clsApplicationObject.ConfiguratorPKCaches[ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor].PKDataCache;
 
-				int pKCacheGrillesAppLimitHits = cache.GetPKCacheHits(LimitedCachingObjectType.AppLimitGrille);
-				int pKCacheGrillePatternLimitHits = cache.GetPKCacheHits(LimitedCachingObjectType.AppLimitGrillePattern);
-				int pKCacheWindowsLimitHits = cache.GetPKCacheHits(LimitedCachingObjectType.MemberWindow);
+				int pKCacheGrillesAppLimitHits = cache.GetPKCacheHits(LimitedCachingObjectType.GrilleApp);
+				int pKCacheGrillePatternLimitHits = cache.GetPKCacheHits(LimitedCachingObjectType.GrillePattern);
+				int pKCacheWindowsLimitHits = cache.GetPKCacheHits(LimitedCachingObjectType.Window);
 
-				int pKCacheGrillesAppLimitMisses = cache.GetPKCacheMisses(LimitedCachingObjectType.AppLimitGrille);
-				int pKCacheGrillePatternLimitMisses = cache.GetPKCacheMisses(LimitedCachingObjectType.AppLimitGrillePattern);
-				int pKCacheWindowsLimitMisses = cache.GetPKCacheMisses(LimitedCachingObjectType.MemberWindow);
+				int pKCacheGrillesAppLimitMisses = cache.GetPKCacheMisses(LimitedCachingObjectType.GrilleApp);
+				int pKCacheGrillePatternLimitMisses = cache.GetPKCacheMisses(LimitedCachingObjectType.GrillePattern);
+				int pKCacheWindowsLimitMisses = cache.GetPKCacheMisses(LimitedCachingObjectType.Window);
 
 				// Hits and misses are recorded only for caches with a positive limit and some
 				// activity. Counters are cleared either way.

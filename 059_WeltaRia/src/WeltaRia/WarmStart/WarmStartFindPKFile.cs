@@ -81,7 +81,7 @@ namespace WeltaRia.WarmStart
 
                     return WrapSingleFileName(GetFileName(string.Format("P{0}.dll", ID), type, m_sParametricDirectory, brandFolder, brandDLLPrefix));
 
-                case PKDLLTypes.GridPattern:
+                case PKDLLTypes.GrillePattern:
                     if (string.IsNullOrWhiteSpace(ID))
                     {
                         return GetFileNames(type, m_sGrillePatternDirectory, brandFolder, brand.BrandID);
@@ -89,7 +89,7 @@ namespace WeltaRia.WarmStart
 
                     return WrapSingleFileName(GetFileName(string.Format("GP{0}.dll", ID), type, m_sGrillePatternDirectory, brandFolder, brandDLLPrefix));
 
-                case PKDLLTypes.GridApplication:
+                case PKDLLTypes.GrilleApp:
                     if (string.IsNullOrWhiteSpace(ID))
                     {
                         return GetFileNames(type, m_sGrilleAppDirectory, brandFolder, brand.BrandID);
@@ -105,11 +105,11 @@ namespace WeltaRia.WarmStart
 
                     return WrapSingleFileName(GetFileName(string.Format("PK{0}.dll", ID), type, m_sLibraryDirectory, brandFolder, brandDLLPrefix));
 
-                case PKDLLTypes.GrillEngine:
+                case PKDLLTypes.GrilleEngine:
                     // These fixed-name types ignore ID and resolve to at most one file.
                     return WrapSingleFileName(GetFileName("GrilleEngine.dll", type, m_GrilleEngineDirectory, brandFolder, brandDLLPrefix));
 
-                case PKDLLTypes.Wrapping:
+                case PKDLLTypes.Wrap:
                     if (string.IsNullOrWhiteSpace(ID))
                     {
                         return GetFileNames(type, m_sWrappingDirectory, brandFolder, brand.BrandID);

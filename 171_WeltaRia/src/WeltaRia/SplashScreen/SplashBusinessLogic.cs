@@ -230,7 +230,7 @@ namespace WeltaRia.SplashScreen
 
         /// <summary>
         /// Maps the autoloader's answer onto a login state. An incomplete or failed autoloader run
-        /// still yields Success, so the user can log in and update later. Only ForceBreak blocks
+        /// still yields LoginPass, so the user can log in and update later. Only ForceBreak blocks
         /// the login.
         /// </summary>
         private ZALDETIA.CommonLibrary.LoginState DoCheckForUpdates(IASIProgressCallback2 callback, ref string MessageToDisplayInThreadedDialog)
@@ -259,7 +259,7 @@ namespace WeltaRia.SplashScreen
                 switch (returnValue)
                 {
                     case AutoloaderAction.SkipAll:
-                        t_eLS = LoginState.Success;
+                        t_eLS = LoginState.LoginPass;
                         break;
                     case AutoloaderAction.SkipDb:
                         // customDb is kept only for SkipDb, so CustomDBUpdate stays at its
@@ -272,13 +272,13 @@ namespace WeltaRia.SplashScreen
                         break;
                     case AutoloaderAction.ErrorCompleting:
                         MessageToDisplayInThreadedDialog = SplashResources.Strings.LoginLocallyAndSkipUpdates;
-                        t_eLS = LoginState.Success;
+                        t_eLS = LoginState.LoginPass;
                         break;
                 }
             }
             else
             {
-                t_eLS = LoginState.Success;
+                t_eLS = LoginState.LoginPass;
                 MessageToDisplayInThreadedDialog = SplashResources.Strings.LoginLocallyAndSkipUpdates;
             }
 
@@ -372,16 +372,16 @@ namespace WeltaRia.SplashScreen
                             t_bPasswordAboutToExpire = true;
                             returnValue = LoginStatus.Success;
                             DisplayProgress(threadedDialog, oD1, SplashResources.Strings.StatusAuthSuccess);
-                            t_eLS = LoginState.Success;
+                            t_eLS = LoginState.LoginPass;
                         }
                         else
                         {
                             DisplayProgress(threadedDialog, oD1, SplashResources.Strings.StatusAuthSuccess);
-                            t_eLS = LoginState.Success;
+                            t_eLS = LoginState.LoginPass;
                         }
                         break;
                     case LoginStatus.InvalidLogin:
-                        t_eLS = LoginState.FailInvalidLogin;
+                        t_eLS = LoginState.LoginFail;
                         break;
                     case LoginStatus.UsernameAvailable:
                         t_eLS = LoginState.FailInvalidUsernameForActivation;
@@ -413,7 +413,7 @@ namespace WeltaRia.SplashScreen
                         else
                         {
                             returnValue = LoginStatus.Success;
-                            t_eLS = LoginState.Success;
+                            t_eLS = LoginState.LoginPass;
                         }
                         break;
                     default:
@@ -421,7 +421,7 @@ namespace WeltaRia.SplashScreen
                         break;
                 }
 
-                if (t_eLS != LoginState.Success)
+                if (t_eLS != LoginState.LoginPass)
                 {
                     DisplayProgress(threadedDialog, oD1, SplashResources.Strings.StatusAuthFailed);
                 }
@@ -449,14 +449,14 @@ namespace WeltaRia.SplashScreen
                     if (m_SkipAutoLoaderDueToTerminalServices)
                     {
                         strAutoloaderMessage = SplashResources.Strings.SkippingAutoloaderUpdatesDueToTerminalServices;
-                        t_eLS = LoginState.Success;
+                        t_eLS = LoginState.LoginPass;
                     }
                     else if (!m_bShowUI && this.bLogOffApplcation)
-                        t_eLS = LoginState.Success;
+                        t_eLS = LoginState.LoginPass;
                     else if (oUser.LocalMode || this.bLogOffApplcation)
                     {
                         strAutoloaderMessage = this.bLogOffApplcation ? SplashResources.Strings.LoginAgainAndSkipUpdates : SplashResources.Strings.LoginLocallyAndSkipUpdates;
-                        t_eLS = LoginState.Success;
+                        t_eLS = LoginState.LoginPass;
                     }
                     else
                     {
@@ -501,7 +501,7 @@ namespace WeltaRia.SplashScreen
                 bool bSync = bSync1 && (!m_bSkipSync) && (!oUser.LocalMode) && !this.skipSyncUserAndUpdateLocal;
 
                 //only do the check once the normal sync process is over.. there may be no need to do anything if it is successfull
-                if (t_eLS == LoginState.Success && ApplicationVersioning.Enabled)
+                if (t_eLS == LoginState.LoginPass && ApplicationVersioning.Enabled)
                 {
                     DisplayProgress(threadedDialog, oD1, string.Empty);
                     DisplayProgress(threadedDialog, oD1, SplashResources.Strings.CheckingVersionCompatibility);
@@ -509,13 +509,13 @@ namespace WeltaRia.SplashScreen
                     DisplayProgress(threadedDialog, oD1, "\t" + BuildServerVersioningMessage());
 
                     // When versions are unsupported, only a non-manufacturer AdvancedPackage user
-                    // keeps Success. Sync is suppressed in every case.
+                    // keeps LoginPass. Sync is suppressed in every case.
                     if (!ApplicationVersioning.AreAllVersionsSupportedForUser(oUser.Manufacturer))
                     {
                         //break if this is a vendor or another application.
                         if (oUser.Manufacturer || m_eAppl != AuthApplications.AdvancedPackage)
                         {
-                            t_eLS = LoginState.FailDid_Not_Pass_Version_Check;
+                            t_eLS = LoginState.IncompatibleVersion;
                             DisplayProgress(threadedDialog, oD1, SplashResources.Strings.VersionCompatibilityChecksFailed);
                         }
 
@@ -528,7 +528,7 @@ namespace WeltaRia.SplashScreen
                 }
 
                 //check versioning even in sql and non required situations.. inform however
-                if (t_eLS == LoginState.Success && !ApplicationVersioning.Enabled && bSync && this.m_oAppObject != null)
+                if (t_eLS == LoginState.LoginPass && !ApplicationVersioning.Enabled && bSync && this.m_oAppObject != null)
                 {
                     bool showMessage = false;
                     var wtApps = m_oAppObject.RemoteDataAccess.ApplicationVersions;
@@ -563,7 +563,7 @@ namespace WeltaRia.SplashScreen
 
                 bool bSyncPerformed = false;
 
-                if (t_eLS == LoginState.Success && bSync)
+                if (t_eLS == LoginState.LoginPass && bSync)
                 {
                     bSyncPerformed = true;
 
@@ -590,7 +590,7 @@ namespace WeltaRia.SplashScreen
                     switch (returnValue)
                     {
                         case LoginStatus.InvalidLogin:
-                            t_eLS = LoginState.FailInvalidLogin;
+                            t_eLS = LoginState.LoginFail;
                             break;
                         case LoginStatus.UsernameAvailable:
                             t_eLS = LoginState.FailInvalidUsernameForActivation;
@@ -608,17 +608,17 @@ namespace WeltaRia.SplashScreen
                             t_eLS = LoginState.FailDisjoint;
                             break;
                         case LoginStatus.LocalDatabaseCorrupt:
-                            t_eLS = LoginState.FailDatabaseCorrupt;
+                            t_eLS = LoginState.LocalDatabaseCorrupt;
                             break;
                         case LoginStatus.Success:
-                            t_eLS = LoginState.Success;
+                            t_eLS = LoginState.LoginPass;
                             break;
                         default:
                             t_eLS = LoginState.FailNoLogin;
                             break;
                     }
 
-                    if (t_eLS != LoginState.Success)
+                    if (t_eLS != LoginState.LoginPass)
                     {
                         DisplayProgress(threadedDialog, oD1, SplashResources.Strings.StatusSyncFailed);
                     }
@@ -638,7 +638,7 @@ namespace WeltaRia.SplashScreen
 
                 // Local login runs even when the server sync was skipped. A local authentication
                 // failure overrides any earlier success.
-                if (t_eLS == LoginState.Success && bSync1 && !this.skipLocalUserSync)
+                if (t_eLS == LoginState.LoginPass && bSync1 && !this.skipLocalUserSync)
                 {
                     if (!bSyncPerformed)
                     {
@@ -656,7 +656,7 @@ namespace WeltaRia.SplashScreen
                     }
                     else
                     {
-                        t_eLS = LoginState.FailInvalidLogin;
+                        t_eLS = LoginState.LoginFail;
                     }
                 }
 
@@ -664,7 +664,7 @@ namespace WeltaRia.SplashScreen
                 if (t_eLS == LoginState.FailNoLogin && authenticate != null && !String.IsNullOrEmpty(authenticate.m_sErrorMessage))
                     m_oError = new System.Exception(authenticate.m_sErrorMessage, m_oError);
 
-                if ((m_eAppl == AuthApplications.AdvancedPackage) && (t_eLS == LoginState.Success) && (!oUser.Manufacturer))
+                if ((m_eAppl == AuthApplications.AdvancedPackage) && (t_eLS == LoginState.LoginPass) && (!oUser.Manufacturer))
                     CheckLocalVendorDatabaseCorrupt();
             }
             catch (System.Threading.ThreadAbortException e)
@@ -674,7 +674,7 @@ namespace WeltaRia.SplashScreen
             }
             catch (ZALDETIA.ApplicationObject.LocalSynchronizationBusinessLogic.LocalDatabaseCorruptException ex)
             {
-                t_eLS = LoginState.FailDatabaseCorrupt;
+                t_eLS = LoginState.LocalDatabaseCorrupt;
                 // The inner exception is stored, so Error shows the underlying cause of the
                 // corruption.
                 m_oError = ex.InnerException;

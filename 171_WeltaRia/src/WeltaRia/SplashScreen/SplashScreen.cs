@@ -466,8 +466,8 @@ namespace WeltaRia.SplashScreen {
         private LoginState DoLogin() {
 
             // Reset before the retry loop so a cancelled progress dialog or an unexpected exit
-            // leaves the stored state at Fail rather than a result from an earlier attempt.
-            t_eLS = LoginState.Fail;
+            // leaves the stored state at LoginFail rather than a result from an earlier attempt.
+            t_eLS = LoginState.LoginFail;
             bool bRepeatLogin = false;
             SplashBusinessLogic bizLogic;
 
@@ -502,7 +502,7 @@ namespace WeltaRia.SplashScreen {
                 // results are copied and the network connectivity prompt below is skipped.
                 if (oThreadBox.DialogResult == DialogResult.Cancel)
                 {
-                    return LoginState.Fail;
+                    return LoginState.LoginFail;
                 }
 
                 // These results are copied before the switch so callers can read CustomDBUpdate
@@ -515,21 +515,21 @@ namespace WeltaRia.SplashScreen {
                 string incompatibleVersionMessage;
                 switch (t_eLS)
                 {
-                    case LoginState.Pass:
+                    case LoginState.LoginPass:
                         if (t_bPasswordAboutToExpire) DisplayPasswordAboutToExpire();
                         // The user object reports local mode although the control asked for server
                         // mode, meaning the server login failed and local mode was used instead;
                         // the user is told before the window closes.
                         if (oUser.LocalMode == true && oUser.LocalMode != authControl1.LocalMode)
                             oThreadBox.ShowMessageAboveMe(this, SplashResources.Strings.ServerLoginFailedMsg, SplashResources.Strings.ServerLoginFailed);
-                        // The caller's ShowDialog result encodes the outcome: OK for Pass, Abort
+                        // The caller's ShowDialog result encodes the outcome: OK for LoginPass, Abort
                         // for Cancel, No for Retry, and Cancel from the cancel button.
                         this.DialogResult = DialogResult.OK;
 
                         Close();
 
                         return t_eLS;
-                    case LoginState.Fail:
+                    case LoginState.LoginFail:
                         oThreadBox.ShowMessageAboveMe(this, SplashResources.Strings.InvalidUserNameError, SplashResources.Strings.AccessDenied);
                         break;
                     case LoginState.Cancel:
@@ -552,23 +552,23 @@ namespace WeltaRia.SplashScreen {
                         else
                             oThreadBox.ShowMessageAboveMe(this, SplashResources.Strings.InvalidUserNameError, SplashResources.Strings.AccessDenied);
                         break;
-                    case LoginState.AlreadyLoggedInFail:
+                    case LoginState.AlreadyLoggedIn:
                         oThreadBox.ShowMessageAboveMe(this, SplashResources.Strings.AlreadyLoggedInMsg, SplashResources.Strings.AccessDenied);
                         break;
-                    case LoginState.LastLoginTooOldFail:
+                    case LoginState.LastLoginTooOld:
                         oThreadBox.ShowMessageAboveMe(this, string.Format(SplashResources.Strings.LastLoginTooOldMsg, this.appConfig.LastLoginDayLimit.ToString()),
                                                   SplashResources.Strings.AccessDenied);
                         break;
-                    case LoginState.ServerTimeOut:
+                    case LoginState.ServerTimeSyncIssue:
                         oThreadBox.ShowMessageAboveMe(this, SplashResources.Strings.ServerTimeSyncIssueMsg, SplashResources.Strings.AccessDenied);
                         break;
-                    case LoginState.NeverLoggedInFail:
+                    case LoginState.NeverLoggedIn:
                         oThreadBox.ShowMessageAboveMe(this, SplashResources.Strings.NeverLoggedInMsg, SplashResources.Strings.AccessDenied);
                         break;
-                    case LoginState.ValidateClientInvalidClientFail:
+                    case LoginState.NoClients:
                         oThreadBox.ShowMessageAboveMe(this, SplashResources.Strings.NoClientsMsg, SplashResources.Strings.AccessDenied);
                         break;
-                    case LoginState.ValidateClientRemoteServerFail:
+                    case LoginState.NetworkProblems:
                         oThreadBox.ShowMessageAboveMe(this, SplashResources.Strings.NetworkProblemsMsg, SplashResources.Strings.AccessDenied);
                         break;
                     // This catches every state without its own case; a non-empty error message
@@ -614,7 +614,7 @@ namespace WeltaRia.SplashScreen {
                             oThreadBox.ShowMessageAboveMe(this, appConfig.PasswordExpiredMessage, SplashResources.Strings.AccessDenied);
                         }
                         break;
-                    case LoginState.ForceToLocal:
+                    case LoginState.ForcedLocalLogin:
                         if (!authControl1.LocalMode)
                             oThreadBox.ShowMessageAboveMe(this, SplashResources.Strings.ForcedLocalLoginMsg, SplashResources.Strings.LoginFailed);
                         break;
@@ -623,7 +623,7 @@ namespace WeltaRia.SplashScreen {
 
                         oThreadBox.ShowMessageAboveMe(this, incompatibleVersionMessage, SplashResources.Strings.AccessDenied);
                         break;
-                    case LoginState.SERIALIZEDFILE_CORRUPTION:
+                    case LoginState.LocalDatabaseCorrupt:
                         string corruptedSDFMessage;
 
                         if (!string.IsNullOrEmpty(m_oAppObj.AppConfig.SDFCorruptionHandlingMessage))
