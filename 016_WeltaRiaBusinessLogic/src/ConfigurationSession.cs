@@ -4537,7 +4537,7 @@ namespace WeltaRia.BusinessLogic
 					|| question.QuestionDisplayType == BuildMoreQuestionDisplayType.FreeEntryNumeric))
 				{
 					if (!questionAnswerList.Any(x => x.Item1 == question))
-						return string.Format(Resources.Strings.BuildMoreMissingRequiredAnswer, question.CommonDescriptor, question.QuestionDisplayType);
+						return string.Format(Resources.Strings.BuildMoreMissingRequiredAnswer, question.DisplayName);
 				}
 			}
 			//Sort the parameters in the exact question order needed to apply the build more line.
