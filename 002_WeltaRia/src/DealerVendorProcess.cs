@@ -217,7 +217,7 @@ namespace WeltaRia
 
         /// <summary>
         /// Returns false without launching when the user name or password is empty. Any launch
-        /// result other than ProcessLaunched also returns false and leaves Process unchanged.
+        /// result other than Success also returns false and leaves Process unchanged.
         /// </summary>
         public bool CreateProcess(bool RunAutoloader, bool SyncData, bool LocalMode)
         {
@@ -228,7 +228,7 @@ namespace WeltaRia
                 FENMEROLaunchProcessParams p = new FENMEROLaunchProcessParams();
 
                 p.LocationOfExecutable = InstallLocation;
-                p.TargetApp = FENMEROProcess.Application.CHIP;
+                p.TargetApp = FENMEROProcess.Application.Centerpoint;
                 p.UserName = UserName;
                 p.Password = Password;
                 p.WorkingDirectory = InstallLocation;
@@ -255,7 +255,7 @@ namespace WeltaRia
 
                 switch (processResult.Result)
                 {
-                    case FENMEROLaunchProcessResult.FENMEROLaunchProcessResults.ProcessLaunched:
+                    case FENMEROLaunchProcessResult.FENMEROLaunchProcessResults.Success:
                         m_pProcess = processResult.Process;
                         if (ProcessStarted != null)
                         {

@@ -707,7 +707,7 @@ namespace WeltaRia
             string sPlural = m_oAppObject.AppConfig.SystemNameContactPlural;
             int iContactCount = 0;
 			// The file filter follows the local provider: Jet databases are .mdb, others .sdf.
-			if (m_oAppObject.LocalDataAccess.DataProviderType == DataProviderType.Jet)
+			if (m_oAppObject.LocalDataAccess.DataProviderType == DataProviderType.OleDb)
 			{
 				openFileDialog1.Filter = "Database (*.mdb)|*.mdb|All files (*.*)|*.*";
 			}

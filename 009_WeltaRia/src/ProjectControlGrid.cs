@@ -3340,7 +3340,7 @@ namespace WeltaRia
                             int licensed = m_oAppObject.DataAccess.GetLicenseIDForClient(theQuote.ClientID, LicensedModules.ServiceOrder.ToString());
                             if (theQuote.ChildType == ChildQuoteTypes.None)
                             {
-                                if (m_oAppObject.User.UserContext != UserContexts.None || licensed > 0)
+                                if (m_oAppObject.User.UserContext != UserContexts.NotApplicable || licensed > 0)
                                 {
                                     CreateServiceOrderClicked(theQuote);
                                 }

@@ -32,14 +32,14 @@ namespace ZALDETIA.Autoloader
             m_eProviderType = DBFactory.GetDataProviderType(m_sDatabaseLocation);
 
             IDBSchemaUpdater oDBSchemaUpdater = null;
-            // Only OleDb and SqlCE4 sources have a schema updater; any other provider type applies
+            // Only OleDb and SQLCE sources have a schema updater; any other provider type applies
             // nothing and returns false.
             switch (m_eProviderType)
             {
                 case ZALDETIA.AutoloaderLib.DataProviderType.OleDb:
                     oDBSchemaUpdater = new DBSchemaUpdaterOleDb();
                     break;
-                case ZALDETIA.AutoloaderLib.DataProviderType.SqlCE4:
+                case ZALDETIA.AutoloaderLib.DataProviderType.SQLCE:
                     oDBSchemaUpdater = new DBSchemaUpdaterSqlCE();
                     break;
             }

@@ -2562,19 +2562,19 @@ namespace WeltaRia.BusinessLogic
 
 				if (productSelectionCount != null)
 				{
-                    ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(productSelectionCount.Value, OperationAverageType.FirstProductSelectionCount, true, ConfiguratorTypes.TK, true, brandID);
+                    ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(productSelectionCount.Value, OperationAverageType.ProductSelectionQuestionCount, true, ConfiguratorTypes.TK, true, brandID);
                 }
 
-                ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(calculatedMetrics.Unlocked, OperationAverageType.UnlockedQuestions, true, ConfiguratorTypes.TK, true, brandID);
-                ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(calculatedMetrics.Defaulted, OperationAverageType.DefaultedQuestions, true, ConfiguratorTypes.TK, true, brandID);
+                ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(calculatedMetrics.Unlocked, OperationAverageType.VisibleUnlockedQuestionCount, true, ConfiguratorTypes.TK, true, brandID);
+                ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(calculatedMetrics.Defaulted, OperationAverageType.QuestionDefaultedByPK, true, ConfiguratorTypes.TK, true, brandID);
 
                 if(includePreferences == true)
 				{
-                    ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(calculatedMetrics.MatchesPreference, OperationAverageType.MatchedPreference, true, ConfiguratorTypes.TK, true, brandID);
+                    ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(calculatedMetrics.MatchesPreference, OperationAverageType.QuestionsMatchPref, true, ConfiguratorTypes.TK, true, brandID);
                 }
 
-                ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(calculatedMetrics.UnAnswered, OperationAverageType.UnansweredQuestions, true, ConfiguratorTypes.TK, true, brandID);
-                ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(calculatedMetrics.Total, OperationAverageType.TotalQuestions, true, ConfiguratorTypes.TK, true, brandID);
+                ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(calculatedMetrics.UnAnswered, OperationAverageType.QuestionsUnanswered, true, ConfiguratorTypes.TK, true, brandID);
+                ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(calculatedMetrics.Total, OperationAverageType.VisibleQuestionCount, true, ConfiguratorTypes.TK, true, brandID);
 			}
 		}
 

@@ -361,7 +361,7 @@ namespace WeltaRia.BusinessLogic
 				MullMirrorQuestion.IsDiffersBreakoutQuestion = ForDiffersBreakouts;
 				MullMirrorQuestion.DisplayAnswersDiffer = !ForDiffersBreakouts && Mulls.Count > 1 && (!MullMirrorQuestion.IsLocked || mirrorAnswer == CommonMirrorAnswer.AnswersDiffer);
 				// Mirror questions never stop the flow, whatever the mull list's stop types say.
-				MullMirrorQuestion.StopType = StopTypeEnum.NoStop;
+				MullMirrorQuestion.StopType = StopTypeEnum.None;
 			}
 
 

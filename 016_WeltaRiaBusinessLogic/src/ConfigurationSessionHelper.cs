@@ -941,10 +941,10 @@ namespace WeltaRia.BusinessLogic
                         AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.UsedStandardSizeRecommendationCB, true, ConfiguratorTypes.Standard, 1, true);
                     }
                 }
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numAnswerClicks, OperationAverageType.ConfigureNumAnswerClicks, true, ConfiguratorTypes.Standard, true, selectedBrandID);
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numNavClicks, OperationAverageType.ConfigureNumNavButtonClicks, true, ConfiguratorTypes.Standard, true, selectedBrandID);
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numAnswerKeyStrokes, OperationAverageType.ConfigureNumAnswerKeystrokes, true, ConfiguratorTypes.Standard, true, selectedBrandID);
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numNavKeyStrokes, OperationAverageType.ConfigureNumNavButtonKeystrokes, true, ConfiguratorTypes.Standard, true, selectedBrandID);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numAnswerClicks, OperationAverageType.ClicksToAnswerQuestion, true, ConfiguratorTypes.Standard, true, selectedBrandID);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numNavClicks, OperationAverageType.ClicksToNavigateConfigurator, true, ConfiguratorTypes.Standard, true, selectedBrandID);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numAnswerKeyStrokes, OperationAverageType.KeyStrokesToAnswerQuestion, true, ConfiguratorTypes.Standard, true, selectedBrandID);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numNavKeyStrokes, OperationAverageType.KeyStrokesToNavigateConfigurator, true, ConfiguratorTypes.Standard, true, selectedBrandID);
             }
 
             if (completedInitialConfigurationMethod == InitialConfigurationMethods.GuidedANCProductSelection || completedInitialConfigurationMethod == InitialConfigurationMethods.PickedNomenclature)

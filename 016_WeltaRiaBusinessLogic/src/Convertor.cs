@@ -447,11 +447,11 @@ namespace WeltaRia.BusinessLogic
             // limitations can raise it to hard.
             StopTypeEnum retVal = wg.GetStopType();
 
-            if (retVal != StopTypeEnum.Hard)
+            if (retVal != StopTypeEnum.HardStop)
             {
                 foreach (clsLineItem li in lim.LineItems)
                 {
-                    if (retVal == StopTypeEnum.Hard) 
+                    if (retVal == StopTypeEnum.HardStop) 
                         break;
                     // Special order units are skipped; any other line with a limitation above
                     // NoRestriction forces a hard stop.
@@ -461,7 +461,7 @@ namespace WeltaRia.BusinessLogic
                         foreach (Limitations oLimit in limitationList)
                         {
                             if (oLimit.LimitationLevel != LimitationLevels.NoRestriction)
-                                retVal = StopTypeEnum.Hard;                
+                                retVal = StopTypeEnum.HardStop;                
                         }
                     }
                 }

@@ -358,7 +358,7 @@ namespace WeltaRia.BusinessLogic
             ID = id;
             DisplayName = displayName;
             DisplayOrder = displayOrder;
-            StopType = StopTypeEnum.NoStop;
+            StopType = StopTypeEnum.None;
             Questions = new List<QuestionInformation>();
             StepDefinition = stepDefinition;
         }
@@ -396,10 +396,10 @@ namespace WeltaRia.BusinessLogic
 
         public void RefreshStepStopType()
         {
-            var stype = StopTypeEnum.NoStop;
+            var stype = StopTypeEnum.None;
             foreach (var q in this.Questions)
             {
-                // Keeps the strictest stop type found; it starts at NoStop for an empty step.
+                // Keeps the strictest stop type found; it starts at None for an empty step.
                 stype = CommonFunctions.GetStricterStopType(stype, q.StopTypeIncludingSubQuestions);
             }
 

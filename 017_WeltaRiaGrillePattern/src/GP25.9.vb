@@ -205,7 +205,7 @@ PrevGB.DrawStartY - barThickness * 3 / 4 < PrevGB.DrawEndY And PrevGB.Radius <= 
                             ' DOStartY 0, DOHeight 60, MaxY 30, bar 1 and GapStep 10, it is 29.5,
                             ' which rounds up to 3 gaps.
                             TotalGapH = DOStartY + DOHeight - (MaxY + Grilleapp.BarThickness / 2)
-                            NumberOfGaps = ZALDETIA.CommonLibrary.GeneralMath.Round(TotalGapH / GapStep, 0, ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.RoundUp)
+                            NumberOfGaps = ZALDETIA.CommonLibrary.GeneralMath.Round(TotalGapH / GapStep, 0, ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.Up)
                             TestGrille = NumberOfGaps
 
                             ' fnd starts True and is never set back. Once a step finds less than
@@ -315,7 +315,7 @@ PrevGB.DrawStartY - barThickness * 3 / 4 < PrevGB.DrawEndY And PrevGB.Radius <= 
                     ' The centre-line step splits the space above the highest bar evenly. With
                     ' DOStartY 0, DOHeight 60, MaxY 30 and GapStep 10, this gives 30 / 3 = 10.
                     TotalGapH = DOStartY + DOHeight - MaxY
-                    NumberOfGaps = ZALDETIA.CommonLibrary.GeneralMath.Round(TotalGapH / GapStep, 0, ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.RoundUp)
+                    NumberOfGaps = ZALDETIA.CommonLibrary.GeneralMath.Round(TotalGapH / GapStep, 0, ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.Up)
                     AdjustedGapH = (TotalGapH / NumberOfGaps)
 
                     Select Case Me.JoineryI.DivisionType

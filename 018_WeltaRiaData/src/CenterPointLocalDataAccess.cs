@@ -177,7 +177,7 @@ namespace WeltaRia.Data
 
                 // SQL Server Compact needs TOP written with parentheses, so the syntax depends on
                 // the provider.
-                string SQL = "SELECT TOP " + (providerType == DataProviderType.SqlServerCe ? "(1)" : "1") + " * FROM LeadTimeCodes WHERE [Code] = @Code";
+                string SQL = "SELECT TOP " + (providerType == DataProviderType.SQLCE ? "(1)" : "1") + " * FROM LeadTimeCodes WHERE [Code] = @Code";
 
                 // If we were provided with a codeType, then we are going to use that as well.
                 if (codeType.HasValue)

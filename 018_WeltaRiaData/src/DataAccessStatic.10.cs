@@ -563,7 +563,7 @@ namespace WeltaRia.Data
 				{
 					cmdCheckTag.CommandType = CommandType.Text;
 					//Read a single row: TOP 1 for most providers, LIMIT 1 for this local provider
-					bool isSQLCE = (localDataProviderType.HasValue && localDataProviderType.Value == DataProviderType.SqlServerCompact);
+					bool isSQLCE = (localDataProviderType.HasValue && localDataProviderType.Value == DataProviderType.SQLCE);
 					string checkTagTxt = "SELECT ";
 					if (!isSQLCE)
 						checkTagTxt += "TOP 1 ";

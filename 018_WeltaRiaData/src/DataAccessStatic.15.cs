@@ -328,7 +328,7 @@ namespace WeltaRia.Data
             // flag is set, and the process runs in a terminal session. Otherwise the caller's root
             // path is used.
             if (appConfig.UseSharedAppFolderForTerminalServices
-                && appConfig.SharedDatabasesForTerminalServices.HasFlag(SharedDatabasesForTerminalServices.Sql_To_Access_Databases)
+                && appConfig.SharedDatabasesForTerminalServices.HasFlag(SharedDatabasesForTerminalServices.SqlToAccess)
                 && TerminalServer.IsTerminalSession())
             {
                 localPath = TerminalServer.GetTrueBaseDirectory();

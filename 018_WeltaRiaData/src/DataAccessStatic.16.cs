@@ -308,7 +308,7 @@ namespace WeltaRia.Data
 				// SQL providers, and the case where no local provider is given, take a Guid
 				// parameter. Other providers get the ID as fixed-length text of 38 characters,
 				// matching Guid.ToString() with braces added by the provider schema convention.
-				if (!LocalDataProviderType.HasValue || LocalDataProviderType.Value == DataProviderType.Sql)
+				if (!LocalDataProviderType.HasValue || LocalDataProviderType.Value == DataProviderType.SqlServer)
 				{
 					objCommandParam.DbType = DbType.Guid;
 					objCommandParam.Value = Question.QuestionID;

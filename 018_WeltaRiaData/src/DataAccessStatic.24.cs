@@ -115,7 +115,7 @@ namespace WeltaRia.Data
 				// SQL Server and SQL Server Compact limit rows with TOP at the start of the query,
 				// while SQLite uses LIMIT at the end; both keep only the first row after the ORDER
 				// BY.
-				if (localDataProviderType != DataProviderType.Sqlite)
+				if (localDataProviderType != DataProviderType.SQLite)
 					sb.Append("TOP 1 ");
 				sb.Append("OG.Name, OG.ID FROM EntryDoorSlabGlassOffsetGroups OG");
 				sb.AppendLine();
@@ -135,7 +135,7 @@ namespace WeltaRia.Data
 				// skipped.
 				sb.AppendLine(" AND OC.GlassAnswerID = @GlassAnswerID");
 				sb.AppendLine("ORDER BY OC.SlabDefinitionID DESC");
-				if (localDataProviderType == DataProviderType.Sqlite)
+				if (localDataProviderType == DataProviderType.SQLite)
 					sb.Append("LIMIT 1");
 				cmd.CommandText = sb.ToString();
 
@@ -177,10 +177,10 @@ namespace WeltaRia.Data
 					cmd.Parameters.Clear();
 					DBFactory.AddParameterInt32(cmd, "@ID", offsetGroup.ID);
 
-					// For SqlServer2005 each SELECT runs as its own command. The other providers
+					// For SqlServer each SELECT runs as its own command. The other providers
 					// run both statements in one batch and step to the second result with
 					// NextResult.
-					if (localDataProviderType == DataProviderType.SqlServer2005)
+					if (localDataProviderType == DataProviderType.SqlServer)
 					{
 						cmd.CommandText = offsets.ToString();
 						using (var reader = cmd.ExecuteReader())

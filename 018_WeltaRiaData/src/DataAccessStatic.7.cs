@@ -26,7 +26,7 @@ namespace WeltaRia.Data
             sql += " FROM ";
             // SQL Server CE gets flat joins. Other providers get the parenthesised nested-join
             // form.
-            if (DataAccess.LocalDataProviderType.HasValue && DataAccess.LocalDataProviderType.Value == ZALDETIA.CommonLibrary.DataProviderType.SqlServerCe35)
+            if (DataAccess.LocalDataProviderType.HasValue && DataAccess.LocalDataProviderType.Value == ZALDETIA.CommonLibrary.DataProviderType.SQLCE)
             {
                 sql += "GrillePattern INNER JOIN GrillePatternToQuestion ON GrillePattern.GPI = GrillePatternToQuestion.GPI INNER JOIN GrillePatternQuestion ON GrillePatternQuestion.QuestionID = GrillePatternToQuestion.QuestionID";
             }

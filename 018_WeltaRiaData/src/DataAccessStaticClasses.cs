@@ -55,7 +55,7 @@ namespace WeltaRia.Data
                     string priceSQL = "SELECT ";
                     // Remote connections and the Microsoft provider limit the result with TOP. The
                     // Jet case is handled further down with LIMIT.
-                    if (RemoteMode || (ProviderType.Value == DataProviderType.Microsoft))
+                    if (RemoteMode || (ProviderType.Value == DataProviderType.SqlServer))
                     {
                         priceSQL += "TOP 1 ";
                     }
@@ -129,7 +129,7 @@ namespace WeltaRia.Data
                     }
 
                     // if this is a local version, use the LIMIT keyword
-                    if (!RemoteMode && (ProviderType.Value == DataProviderType.Jet))
+                    if (!RemoteMode && (ProviderType.Value == DataProviderType.OleDb))
                     {
                         priceSQL += " LIMIT 1";
                     }

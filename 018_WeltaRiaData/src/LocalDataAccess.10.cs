@@ -31,12 +31,12 @@ namespace WeltaRia.Data
 
             // The GUID literal is always built with Access syntax, whatever provider the given
             // connection is. With SelectedQuestionsOnly, only rows with selected = 1 are returned.
-            string sSQL = "select * from ResultWindowsetDimensions where resultid = " + ZALDETIA.LocalDataAccess.DBFactory.GetGuidSyntax(DataProviderType.Access, ID);
+            string sSQL = "select * from ResultWindowsetDimensions where resultid = " + ZALDETIA.LocalDataAccess.DBFactory.GetGuidSyntax(DataProviderType.OleDb, ID);
             if (SelectedQuestionsOnly) sSQL += " and selected = 1";
             // Selected rows come first, then rows are ordered by display name.
             sSQL += " order by selected desc, displayname";
 
-            using (DbCommand comm = ZALDETIA.LocalDataAccess.DBFactory.GetCommand(DataProviderType.Access, sSQL, conn))
+            using (DbCommand comm = ZALDETIA.LocalDataAccess.DBFactory.GetCommand(DataProviderType.OleDb, sSQL, conn))
             {
                 using (DbDataReader dReader = comm.ExecuteReader())
                 {
@@ -78,11 +78,11 @@ namespace WeltaRia.Data
             IDbConnection conn = new OleDbConnection();
             conn.ConnectionString = DesignPointConnectionString;
             conn.Open();
-            string sSQL = "select * from ResultWindowsetDimensionAnswers where resultid = " + ZALDETIA.LocalDataAccess.DBFactory.GetGuidSyntax(DataProviderType.Access, ID) + " and DimensionID = " + ZALDETIA.LocalDataAccess.DBFactory.GetGuidSyntax(DataProviderType.Access, DimensionID);
+            string sSQL = "select * from ResultWindowsetDimensionAnswers where resultid = " + ZALDETIA.LocalDataAccess.DBFactory.GetGuidSyntax(DataProviderType.OleDb, ID) + " and DimensionID = " + ZALDETIA.LocalDataAccess.DBFactory.GetGuidSyntax(DataProviderType.OleDb, DimensionID);
             if (SelectedAnswersOnly) sSQL += " and selected = 1";
             sSQL += " order by selected desc, displayname";
 
-            using (DbCommand comm = ZALDETIA.LocalDataAccess.DBFactory.GetCommand(DataProviderType.Access, sSQL, conn))
+            using (DbCommand comm = ZALDETIA.LocalDataAccess.DBFactory.GetCommand(DataProviderType.OleDb, sSQL, conn))
             {
                 using (DbDataReader dReader = comm.ExecuteReader())
                 {

@@ -705,7 +705,7 @@ namespace WeltaRia.Data
 
                 // The row limit is spelled TOP for SQL Server and LIMIT for SQLite; any other
                 // provider gets no limit, and only the first row read is used.
-                if (m_ProviderType == ZALDETIA.CommonLibrary.DataProviderType.SQLServer)
+                if (m_ProviderType == ZALDETIA.CommonLibrary.DataProviderType.SqlServer)
                 {
                     SQL.Append("TOP 1 ");
                 }
@@ -774,7 +774,7 @@ namespace WeltaRia.Data
                 SQL = new StringBuilder();
                 SQL.Append("SELECT ");
 
-                if (m_ProviderType == ZALDETIA.CommonLibrary.DataProviderType.SQLServer)
+                if (m_ProviderType == ZALDETIA.CommonLibrary.DataProviderType.SqlServer)
                 {
                     SQL.Append("TOP 1 ");
                 }

@@ -266,9 +266,9 @@ namespace WeltaRia.Data
             {
                 switch (this.m_ProviderType)
                 {
-                    case DataProviderType.MSJet:
+                    case DataProviderType.OleDb:
                         return SQLConnectionType.OleDb;
-                    case DataProviderType.SqlLite:
+                    case DataProviderType.SQLite:
                         return SQLConnectionType.SQLLite;
                     default:
                         throw new NotImplementedException("Invalid connection type " + this.m_ProviderType.ToString() + ".");
@@ -282,10 +282,10 @@ namespace WeltaRia.Data
             IDbConnection objConnection = null;
             switch (this.m_ProviderType)
             {
-                case DataProviderType.MSJet:
+                case DataProviderType.OleDb:
                     objConnection = new System.Data.OleDb.OleDbConnection();
                     break;
-                case DataProviderType.SqlLite:
+                case DataProviderType.SQLite:
                     objConnection = new System.Data.SQLite.SQLiteConnection();
                     ((System.Data.SQLite.SQLiteConnection)objConnection).ParseViaFramework = true;
                     break;
@@ -300,10 +300,10 @@ namespace WeltaRia.Data
             IDbDataAdapter objDataAdapter = null;
             switch (this.m_ProviderType)
             {
-                case DataProviderType.MSJet:
+                case DataProviderType.OleDb:
                     objDataAdapter = new System.Data.OleDb.OleDbDataAdapter();
                     break;
-                case DataProviderType.SqlLite:
+                case DataProviderType.SQLite:
                     objDataAdapter = new System.Data.SQLite.SQLiteDataAdapter();
                     break;
                 default:

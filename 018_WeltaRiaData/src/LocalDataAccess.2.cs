@@ -482,7 +482,7 @@ namespace WeltaRia.Data
             // The check needs only one row, so the row limit is written in each provider's
             // dialect: TOP for SQL Server and LIMIT for SQLite. Other providers get no limit.
             string sql = "SELECT ";
-            if (m_ProviderType == DataProviderType.SQL)
+            if (m_ProviderType == DataProviderType.SqlServer)
                 sql += "TOP 1 ";
             sql += "DimensionID From Dimensions";
 

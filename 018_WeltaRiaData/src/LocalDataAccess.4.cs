@@ -82,7 +82,7 @@ namespace WeltaRia.Data
                     // in as ? parameters. Otherwise they are written into the SQL as round-trip
                     // float text with the invariant culture, so a comma decimal separator in the
                     // current culture cannot break the statement.
-                    bool bSQLCE = ((Width is float) && (m_ProviderType != DataProviderType.SqlCE));
+                    bool bSQLCE = ((Width is float) && (m_ProviderType != DataProviderType.SQLCE));
                     string w, h, t;
                     if (bSQLCE)
                     {
@@ -142,7 +142,7 @@ namespace WeltaRia.Data
 
                     // This appends LIMIT 1 for SqlCE while SQL Server gets TOP 1 above; other
                     // providers receive neither and rely on reading only the first row.
-                    if (m_ProviderType == DataProviderType.SqlCE)
+                    if (m_ProviderType == DataProviderType.SQLCE)
                     {
                         sql += " LIMIT 1";
                     }

@@ -50,7 +50,7 @@ namespace WeltaRia.Data
             string strLoadMullOptions = "SELECT mullvalues.* FROM ";
 
             //add this extra table for sql ce as it requires that the join be before the table (for some reason...)
-            if (m_ProviderType == DataProviderType.SqlCe)
+            if (m_ProviderType == DataProviderType.SQLCE)
                 strLoadMullOptions += "MullValues INNER JOIN WindowSetsToMulls ON MullValues.MullID = WindowSetsToMulls.MullID INNER JOIN " +
                                       "WindowSets ON WindowSets.WindowSetID = WindowSetsToMulls.WindowSetID";
             else

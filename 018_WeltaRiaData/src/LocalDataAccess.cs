@@ -176,9 +176,9 @@ namespace WeltaRia.Data
             // and any other provider type gets null.
             switch (m_ProviderType)
             {
-                case DataProviderType.SqlServerCE:
+                case DataProviderType.SQLCE:
                     return "SQLCE_PASSWORD_PLACEHOLDER";
-                case DataProviderType.SqlLite:
+                case DataProviderType.SQLite:
                     return GetLocalDBPasswordForSQLLite(dbPath);
             }
             return null;

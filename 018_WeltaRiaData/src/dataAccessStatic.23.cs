@@ -59,7 +59,7 @@ namespace WeltaRia.Data
                     // Before FilterLevel was a tinyint it is synthesized as 0. SQL Server Compact
                     // needs CByte rather than CAST, and GetValue(5) must yield a value that
                     // converts to a byte.
-                    string colValue = providerType == DataProviderType.DP_TYPE_SQLSERVERCE ? "CByte(0)" : "CAST(0 AS tinyint)";
+                    string colValue = providerType == DataProviderType.SQLCE ? "CByte(0)" : "CAST(0 AS tinyint)";
                     sb.Append(", " + colValue + " as FilterLevel");
                 }
                 else
@@ -587,7 +587,7 @@ namespace WeltaRia.Data
                 // SQL Server Compact cannot run batched statements, so the three queries run one
                 // at a time on the same command and its parameters. Other providers read them as
                 // one batch with NextResult.
-                if (localDataProviderType != null && localDataProviderType.Value == DataProviderType.DP_TYPE_SQLSERVERCE)
+                if (localDataProviderType != null && localDataProviderType.Value == DataProviderType.SQLCE)
                 {
                     // The order matters: the definitions must be loaded before the glass and
                     // answer rows, which are attached by looking up a definition's ID.

@@ -18,7 +18,6 @@ namespace FENMERO.UnitConfigurationDataAccess
         Native = 0,
         XML = 1,
         NoPreference = 2,
-        ZippedNative = Native,
     }
 
 }

@@ -79,7 +79,7 @@ namespace FENMERO.UnitConfigurationDataAccess
 				{
                     UnitConfigurationHelper.LoadUnitConfigurationFromFile(sUnitConfigDataFolder + sUnitConfigurationDirectory + LineItemMaster.LineItemMasterID.ToString(), 
                                                                                      LineItemMaster, 
-                                                                                     AsZipped ? DesiredUnitConfigurationFormat.ZippedNative : DesiredUnitConfigurationFormat.XML, out UnitConfigurationXML, out UnitConfigurationNative, FixUnitConfigIfAppropriate, out NeedFixUnitConfig, this.EnablePOFunctionality, LoadForCanceledLines);          
+                                                                                     AsZipped ? DesiredUnitConfigurationFormat.Native : DesiredUnitConfigurationFormat.XML, out UnitConfigurationXML, out UnitConfigurationNative, FixUnitConfigIfAppropriate, out NeedFixUnitConfig, this.EnablePOFunctionality, LoadForCanceledLines);          
 				}
 			}
 			if (!AsZipped)

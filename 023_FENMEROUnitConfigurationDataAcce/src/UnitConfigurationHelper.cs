@@ -89,7 +89,7 @@ namespace FENMERO.UnitConfigurationDataAccess
 					UnitConfigurationNative = InputData;
 				
 				// Update output values
-				if (DesiredOutputFormat == DesiredUnitConfigurationFormat.ZippedNative)
+				if (DesiredOutputFormat == DesiredUnitConfigurationFormat.Native)
 				{
 					// If the native version doesn't exist, make it
 					if ((UnitConfigurationNative == null || UnitConfigurationNative.Length == 0) && !String.IsNullOrEmpty(UnitConfigurationXML))

@@ -187,7 +187,7 @@ namespace ZALDETIA.AdvancedSearch
 
 			switch(oSearchField.FieldType)
 			{
-				case FieldType.ftDate:
+				case FieldType.DateTimeRange:
 					Values = oSearchField.Value.Trim().Split(' ');
 					if (Values.Length > 2)
 					{
@@ -196,14 +196,14 @@ namespace ZALDETIA.AdvancedSearch
 						sSearchClause = " CONVERT(varchar(10)," + oSearchField.Table + "." + oSearchField.FieldName + ",101) BETWEEN CONVERT(dateTime,'" + FromDate.ToString() + "') AND CONVERT(dateTime,'" + ToDate.ToString() + "') " ;
 					}
 					return sSearchClause;
-				case FieldType.ftClientGUID:
+				case FieldType.DropDownClient:
 					if (Regex.Match(oSearchField.Value, @"^(\{){0,1}[0-9a-fA-F]{8}\-[0-9a-fA-F]{4}\-[0-9a-fA-F]{4}\-[0-9a-fA-F]{4}\-[0-9a-fA-F]{12}(\}){0,1}$").Success)
 					{
 						sSearchClause = oSearchField.Table + ".ClientID = '" + oSearchField.Value + "'" ;
 						return sSearchClause;
 					}
 					break;
-				case FieldType.ftUserGUID:
+				case FieldType.DropDownUser:
 					if (Regex.Match(oSearchField.Value, @"^(\{){0,1}[0-9a-fA-F]{8}\-[0-9a-fA-F]{4}\-[0-9a-fA-F]{4}\-[0-9a-fA-F]{4}\-[0-9a-fA-F]{12}(\}){0,1}$").Success)
 					{
 						sSearchClause = oSearchField.Table + ".UserID = '" + oSearchField.Value + "'" ;
@@ -373,53 +373,53 @@ namespace ZALDETIA.AdvancedSearch
 
 		private void InitializeSearchFields()
 		{
-			m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.QuoteNumber, "QuoteNumber", TABLE_QUOTES, string.Empty, true, true, FieldType.ftString, string.Empty, ResultFieldType.ftDefault, true));
+			m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.QuoteNumber, "QuoteNumber", TABLE_QUOTES, string.Empty, true, true, FieldType.EditText, string.Empty, ResultFieldType.Visible, true));
 
 			if ( m_oAppObject.AppConfig.UseAlternativeItemID )
-				m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.LIMNumber, "ItemID", TABLE_LINEITEMMASTER, string.Empty, true, false, FieldType.ftString, "LIMNumber", ResultFieldType.ftAlias, false));
+				m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.LIMNumber, "ItemID", TABLE_LINEITEMMASTER, string.Empty, true, false, FieldType.EditText, "LIMNumber", ResultFieldType.ftAlias, false));
 			else
-				m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.LIMNumber, "LineNumber", TABLE_LINEITEMMASTER, string.Empty, true, false, FieldType.ftString, "LIMNumber", ResultFieldType.ftAlias, false));
+				m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.LIMNumber, "LineNumber", TABLE_LINEITEMMASTER, string.Empty, true, false, FieldType.EditText, "LIMNumber", ResultFieldType.ftAlias, false));
 
-			m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.LINumber, "LineNumber", TABLE_LINEITEMS, string.Empty, true, false, FieldType.ftString, "LINumber", ResultFieldType.ftAlias, false));
+			m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.LINumber, "LineNumber", TABLE_LINEITEMS, string.Empty, true, false, FieldType.EditText, "LINumber", ResultFieldType.ftAlias, false));
 
-			m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.LineNumber, "LineNumber", string.Empty, string.Empty, false, false, FieldType.ftString, string.Empty, ResultFieldType.ftDefault, false));
+			m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.LineNumber, "LineNumber", string.Empty, string.Empty, false, false, FieldType.EditText, string.Empty, ResultFieldType.Visible, false));
 
 			if (m_oAppObject.AppConfig.SwitchToLatestDBSchemaVersion)
 			{
-				m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.Description, "Description", TABLE_LINEITEMS, string.Empty, false, false, FieldType.ftString, string.Empty, ResultFieldType.ftDefault, false));
-				m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.DescriptionComp, "DescriptionComp", TABLE_LINEITEMS, string.Empty, true, false, FieldType.ftString, string.Empty, ResultFieldType.ftNone, false));
-				m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.Room, "Room", TABLE_LINEITEMS, string.Empty, false, false, FieldType.ftString, string.Empty, ResultFieldType.ftDefault, false));
-				m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.Room, "RoomComp", TABLE_LINEITEMS, string.Empty, true, false, FieldType.ftString, string.Empty, ResultFieldType.ftNone, false));
+				m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.Description, "Description", TABLE_LINEITEMS, string.Empty, false, false, FieldType.EditText, string.Empty, ResultFieldType.Visible, false));
+				m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.DescriptionComp, "DescriptionComp", TABLE_LINEITEMS, string.Empty, true, false, FieldType.EditText, string.Empty, ResultFieldType.Exclude, false));
+				m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.Room, "Room", TABLE_LINEITEMS, string.Empty, false, false, FieldType.EditText, string.Empty, ResultFieldType.Visible, false));
+				m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.Room, "RoomComp", TABLE_LINEITEMS, string.Empty, true, false, FieldType.EditText, string.Empty, ResultFieldType.Exclude, false));
 			}
 			else
 			{
-				m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.Description, "Description", TABLE_LINEITEMS, string.Empty, true, false, FieldType.ftString, string.Empty, ResultFieldType.ftDefault, false));
+				m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.Description, "Description", TABLE_LINEITEMS, string.Empty, true, false, FieldType.EditText, string.Empty, ResultFieldType.Visible, false));
 			}
 
 			Field fld1 = new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.QuoteStatus, "Status", TABLE_QUOTES, string.Empty, true, true, FieldType.ftQuoteStatusInt, string.Empty, ResultFieldType.ftAlias, false) ;
 			fld1.EnumType = typeof(QuoteStatus) ;
 			m_oLineItemSearchFields.Add(fld1) ;
 
-			m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.OrderDate, "OrderDate", TABLE_QUOTES, string.Empty, true, true, FieldType.ftDate, string.Empty, ResultFieldType.ftDefault, "d", true));
-			m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.CustomerName, "ClientName", TABLE_CLIENTS, string.Empty, true, true, FieldType.ftClientGUID, string.Empty, ResultFieldType.ftDefault, false));
-			m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.UserName, "UserName", TABLE_USERS, string.Empty, true, true, FieldType.ftUserGUID, string.Empty, ResultFieldType.ftDefault, false));
-			m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.ProductCode, "ProductCode", TABLE_LINEITEMS, string.Empty, true, true, FieldType.ftString, string.Empty, ResultFieldType.ftDefault, false));
+			m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.OrderDate, "OrderDate", TABLE_QUOTES, string.Empty, true, true, FieldType.DateTimeRange, string.Empty, ResultFieldType.Visible, "d", true));
+			m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.CustomerName, "ClientName", TABLE_CLIENTS, string.Empty, true, true, FieldType.DropDownClient, string.Empty, ResultFieldType.Visible, false));
+			m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.UserName, "UserName", TABLE_USERS, string.Empty, true, true, FieldType.DropDownUser, string.Empty, ResultFieldType.Visible, false));
+			m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.ProductCode, "ProductCode", TABLE_LINEITEMS, string.Empty, true, true, FieldType.EditText, string.Empty, ResultFieldType.Visible, false));
 			if (m_oAppObject.AppConfig.SpecialOrder)
 			{
 				if (m_oAppObject.AppConfig.SwitchToLatestDBSchemaVersion)
-					m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.SpecialOrder, "SpecialOrderUnitTiny", TABLE_LINEITEMS, "", true, true, FieldType.ftBoolean, string.Empty, ResultFieldType.ftBoolean, false));
+					m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.SpecialOrder, "SpecialOrderUnitTiny", TABLE_LINEITEMS, "", true, true, FieldType.DropDownTrueFalse, string.Empty, ResultFieldType.ftBoolean, false));
 				else
-					m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.SpecialOrder, "SpecialOrderUnit", TABLE_LINEITEMS, "", true, true, FieldType.ftBoolean, string.Empty, ResultFieldType.ftBoolean, false));
+					m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.SpecialOrder, "SpecialOrderUnit", TABLE_LINEITEMS, "", true, true, FieldType.DropDownTrueFalse, string.Empty, ResultFieldType.ftBoolean, false));
 			}			
 
 			if ((m_oAppObject.AppConfig.baseQuoteHeaderConfiguration != null) && m_oAppObject.AppConfig.SwitchToLatestDBSchemaVersion)
 			{
 				m_bUsingQuoteShippingAddressFields = true;
 
-				m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.QuoteShippingAddress, "Address1", TABLE_QUOTESHIPPINGADDRESS, string.Empty, true, true, FieldType.ftString, string.Empty, ResultFieldType.ftDefault, false));
+				m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.QuoteShippingAddress, "Address1", TABLE_QUOTESHIPPINGADDRESS, string.Empty, true, true, FieldType.EditText, string.Empty, ResultFieldType.Visible, false));
 
 				if (m_oAppObject.AppConfig.baseQuoteHeaderConfiguration.ConfigValues.ContainsKey("ShippingLot"))
-					m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.QuoteShippingLot, "Lot", TABLE_QUOTESHIPPINGADDRESS, string.Empty, true, true, FieldType.ftString, string.Empty, ResultFieldType.ftDefault, false));
+					m_oLineItemSearchFields.Add(new Field(ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources.Strings.QuoteShippingLot, "Lot", TABLE_QUOTESHIPPINGADDRESS, string.Empty, true, true, FieldType.EditText, string.Empty, ResultFieldType.Visible, false));
 			}
 		}
 		#endregion Private and protected methods

@@ -615,7 +615,7 @@ namespace ZALDETIA.AdvancedSearch
             }
             else if (twoStepCompaniesForUser.Count > 0)
             {
-                string sInIDs = twoStepCompaniesForUser.GetTwoStepCompanyIDsForSQL(DataProviderType.SqlClient);
+                string sInIDs = twoStepCompaniesForUser.GetTwoStepCompanyIDsForSQL(DataProviderType.SqlServer);
                 if (!m_bIsTwoStepUser)
                 {
                     searchParams.WhereClauses.Add(archiveTable + ".TwoStepCompanyID IS NULL OR " + archiveTable + ".TwoStepCompanyID IN (" + sInIDs + ") ");
@@ -1258,8 +1258,8 @@ namespace ZALDETIA.AdvancedSearch
             {
                 if (ZALDETIA.User.UserSecurityParser.ValidateSecurity(m_sUserSecurity, "HideLinesForInaccessibleBrands")) //has brand item security
                 {
-                    BrandFilterType brandFilter = m_oAppConfig != null ? m_oAppConfig.BrandFilter : BrandFilterType.NotRestricted;
-                    if (brandFilter != BrandFilterType.NotRestricted)
+                    BrandFilterType brandFilter = m_oAppConfig != null ? m_oAppConfig.BrandFilter : BrandFilterType.None;
+                    if (brandFilter != BrandFilterType.None)
                     {
                         // Brand access is restricted. Don't show quotes that don't have any lines the user has access to.
                         string accessCheckWhereClause = "EXISTS (SELECT 1 FROM LineItemMaster LIMACCCHECK WHERE LIMACCCHECK.QuoteID = Quotes.QuoteID ";

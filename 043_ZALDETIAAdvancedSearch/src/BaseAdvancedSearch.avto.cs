@@ -320,13 +320,13 @@ namespace ZALDETIA.AdvancedSearch
 			if (resultBytes != null && resultBytes.Length > 0)
 				oSearchResult.LoadBinarySerialization(resultBytes);
 			else
-				oSearchResult.ErrorCode = SearchResultErrorCode.Error;
+				oSearchResult.ErrorCode = SearchResultErrorCode.UnknownError;
 
 			// Errors are shown to the user here, and the result is still returned so the caller
 			// can read ErrorCode.
 			switch (oSearchResult.ErrorCode)
 			{
-				case SearchResultErrorCode.Error:
+				case SearchResultErrorCode.UnknownError:
 
 					MessageBox.Show(BaseAdvancedSearchResources.Strings.AnErrorOccuredDuringYourSearchPleaseTryAgain, BaseAdvancedSearchResources.Strings.SearchError);
 					break;

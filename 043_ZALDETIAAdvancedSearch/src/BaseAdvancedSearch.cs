@@ -337,7 +337,7 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField, // FieldType
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText, // FieldType
                 string.Empty,
                 ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Radio,
                 true)
@@ -350,9 +350,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true)
                 );
 
@@ -365,7 +365,7 @@ namespace ZALDETIA.AdvancedSearch
                 true,
                 ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.Combobox,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true)
                );
 
@@ -376,9 +376,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true)
                 );
 
@@ -389,9 +389,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.DateField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.DateTimeRange,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true)
                 );
 
@@ -402,9 +402,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.DateField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.DateTimeRange,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true)
                 );
 
@@ -415,9 +415,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.DateField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.DateTimeRange,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true)
                 );
 
@@ -428,9 +428,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true)
                 );
 
@@ -441,9 +441,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true)
                 );
 
@@ -454,9 +454,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true)
                 );
 
@@ -468,9 +468,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true);
             // Fields from CustomerProjectInformation are placed on the JobInformation filter tab.
             // Fields from the Quotes table keep their default tab.
@@ -485,9 +485,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true);
             fld.FilterTab = QuoteSearchFilterTabs.JobInformation;
             m_oSearch.Add(fld);
@@ -500,9 +500,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true);
             fld.FilterTab = QuoteSearchFilterTabs.JobInformation;
             m_oSearch.Add(fld);
@@ -515,9 +515,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true);
             fld.FilterTab = QuoteSearchFilterTabs.JobInformation;
             m_oSearch.Add(fld);
@@ -530,9 +530,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true);
             fld.FilterTab = QuoteSearchFilterTabs.JobInformation;
             m_oSearch.Add(fld);
@@ -545,9 +545,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true);
             fld.FilterTab = QuoteSearchFilterTabs.JobInformation;
             m_oSearch.Add(fld);
@@ -560,9 +560,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true);
             fld.FilterTab = QuoteSearchFilterTabs.JobInformation;
             m_oSearch.Add(fld);
@@ -575,9 +575,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true);
             fld.FilterTab = QuoteSearchFilterTabs.JobInformation;
             m_oSearch.Add(fld);
@@ -590,9 +590,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true);
             fld.FilterTab = QuoteSearchFilterTabs.JobInformation;
             m_oSearch.Add(fld);
@@ -605,9 +605,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true);
             fld.FilterTab = QuoteSearchFilterTabs.JobInformation;
             m_oSearch.Add(fld);
@@ -620,9 +620,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true);
             fld.FilterTab = QuoteSearchFilterTabs.JobInformation;
             m_oSearch.Add(fld);
@@ -635,9 +635,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true);
             fld.FilterTab = QuoteSearchFilterTabs.JobInformation;
             m_oSearch.Add(fld);
@@ -650,7 +650,7 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
                 ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Radio,
                 true);
@@ -665,9 +665,9 @@ namespace ZALDETIA.AdvancedSearch
                 string.Empty,
                 true,
                 true,
-                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.StringField,
+                ZALDETIA.CommonLibrary.AdvancedSearch.FieldType.EditText,
                 string.Empty,
-                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Text,
+                ZALDETIA.CommonLibrary.AdvancedSearch.ResultFieldType.Visible,
                 true);
             fld.FilterTab = QuoteSearchFilterTabs.JobInformation;
             m_oSearch.Add(fld);

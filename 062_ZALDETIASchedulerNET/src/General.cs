@@ -457,12 +457,7 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>Here as well</summary>
         Shipped = 3,
         /// <summary>Part of the shipment shipped (104's shipment completion moves back orders onto it).</summary>
-        PartialShipped = 4,
-        // Named by 104's shipment list: an open shipment is one not loaded yet, one loading is partially loaded, a
-        // closed one has shipped.
-        Open = NotLoaded,
-        Loading = PartiallyLoaded,
-        Closed = Shipped
+        PartialShipped = 4
     }
 
     /// <summary>

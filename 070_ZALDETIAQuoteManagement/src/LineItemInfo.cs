@@ -653,7 +653,7 @@ namespace ZALDETIA.QuoteManagement
 			// SaveData stores the same two forms.
 			if (m_oLineItem.JambDepth > 0)
 				this.txtJambDepth.Text = GeneralMath.GetFeetInchesAndFraction(m_oLineItem.JambDepth,
-					roundPrecision, GeneralMath.RoundDirection.RoundDown);
+					roundPrecision, GeneralMath.RoundDirection.Down);
 			else
 				this.txtJambDepth.Text = m_oLineItem.JambDepthText;
 
@@ -701,11 +701,11 @@ namespace ZALDETIA.QuoteManagement
 
 			if (m_oLineItem.RoughOpeningWidth > 0)
 				this.txtRoughWidth.Text = GeneralMath.GetFeetInchesAndFraction(m_oLineItem.RoughOpeningWidth,
-					roundPrecision, GeneralMath.RoundDirection.RoundDown);
+					roundPrecision, GeneralMath.RoundDirection.Down);
 
 			if (m_oLineItem.RoughOpeningHeight > 0)
 				this.txtRoughHeight.Text = GeneralMath.GetFeetInchesAndFraction(m_oLineItem.RoughOpeningHeight,
-					roundPrecision, GeneralMath.RoundDirection.RoundDown);
+					roundPrecision, GeneralMath.RoundDirection.Down);
 
 			m_fAdjustmentFactor = m_oLineItem.PriceAdjustmentFactor;
 			this.txtAdjFactor.Text = m_fAdjustmentFactor.ToString("P");
@@ -1460,7 +1460,7 @@ namespace ZALDETIA.QuoteManagement
 			{
 				float roundPrecision = GeneralMath.ConvertFractionToDecimal("1/64");
 				txtMeasurementTextBox.Text = GeneralMath.GetFeetInchesAndFraction(fMeasurement,
-					roundPrecision, GeneralMath.RoundDirection.RoundDown);
+					roundPrecision, GeneralMath.RoundDirection.Down);
 			}
 		}
 		#endregion

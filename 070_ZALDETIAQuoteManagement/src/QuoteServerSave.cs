@@ -226,7 +226,7 @@ namespace ZALDETIA.QuoteManagement
 
                 if ((object)ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject != null)
                 {
-                    ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(dtStartStamp, DateTime.Now, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.Save, false, ConfiguratorTypes.None, false);
+                    ZALDETIA.CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(dtStartStamp, DateTime.Now, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.QuoteSaveProcessing, false, ConfiguratorTypes.None, false);
                 }
                 
                 // Local copies are taken after the dialog has closed and the worker is done

@@ -1365,7 +1365,7 @@ namespace WeltaRia
 				}
 
 				//Check that the brand selected for the quote is compatible with the client selected
-				if ((oAppConfig.BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.ClientSelect || oAppConfig.BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.Both) 
+				if ((oAppConfig.BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.ClientSelect || oAppConfig.BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.UserAndClient) 
 					&& oQuote.BrandIDs.Count > 0 && lvi.Tag is Guid)
 				{
 					//If the quote has lines with brands associated, check that the selected client is compatible with all the brands
@@ -1408,7 +1408,7 @@ namespace WeltaRia
 			}
 
 			// DO NOT ALLOW A DEALER WITHOUT A SERVICE ORDER LICENSE TO CREATE A SERVICE ORDER
-			if (this.oQuote != null && this.oQuote.ChildType == ChildQuoteTypes.ServiceOrder && this.oUser.UserContext == UserContexts.Dealer)
+			if (this.oQuote != null && this.oQuote.ChildType == ChildQuoteTypes.ServiceOrder && this.oUser.UserContext == UserContexts.DCP)
 			{
 				// ClientID returns gIDClient, which is set from the selected row.
 				if (m_oAppObject.DataAccess.GetLicenseIDForClient(this.ClientID, LicensedModules.ServiceOrder.ToString()) <= 0)

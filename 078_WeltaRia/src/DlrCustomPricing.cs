@@ -839,7 +839,7 @@ namespace WeltaRia
             priceChanges.DealerMiscTaxable = (TaxCalculationTypes)cboMiscTaxable.SelectedIndex;
 
             // Index 1 of the tax-exempt combo maps to a taxable line.
-            priceChanges.DealerIsTaxable = (comboBoxTaxExempt.SelectedIndex == 1) ? TaxExemptChanges.True : TaxExemptChanges.False;
+            priceChanges.DealerIsTaxable = (comboBoxTaxExempt.SelectedIndex == 1) ? TaxExemptChanges.Yes : TaxExemptChanges.No;
 
             bool bHasDiscountOverrideChanged =
                 m_oLineItem.ApplyDiscToOverriddenDealerPrice != m_bApplyDiscountEvenThoughOverriddenDealerPrice;

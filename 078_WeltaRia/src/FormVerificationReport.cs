@@ -54,7 +54,7 @@ namespace WeltaRia
         public static bool DisplayVerificationReport(clsApplicationObject appObject, clsQuotation quote, List<clsLineItemMaster> linesCompleted,
             List<clsLineItemMaster> linesNotCompleted, bool readOnly)
         {
-            if (appObject.AppConfig.BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.NoFilter)
+            if (appObject.AppConfig.BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.None)
             {
                 return true;
             }

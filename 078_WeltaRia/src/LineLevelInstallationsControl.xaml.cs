@@ -143,7 +143,7 @@ namespace WeltaRia
                 {
                     // Dealer pricing shows for absolute charges only, and then only when the user
                     // has a context or the dealer-pricing right.
-                    if (m_oAppObject.User.UserContext != UserContexts.None || m_oAppObject.User.ValidateSecurity("CanEditInstallChargeDealerPricing"))
+                    if (m_oAppObject.User.UserContext != UserContexts.NotApplicable || m_oAppObject.User.ValidateSecurity("CanEditInstallChargeDealerPricing"))
                     {
                         gbDealerPrice.Visibility = Visibility.Visible;
                     }

@@ -57,7 +57,7 @@ namespace WeltaRia
 					// A manufacturer user editing a line created in the ZALDETIAUser context may
 					// only replace its description through the dialog. The full service-line
 					// editor is not opened for it.
-					if (oServiceLine.UserContext == UserContexts.ZALDETIAUser && AppObject.User.UserContext == UserContexts.Manufacturer)
+					if (oServiceLine.UserContext == UserContexts.ZALDETIAUser && AppObject.User.UserContext == UserContexts.MCP)
 					{
 						using (FormMakeServicedByManufacturer form = new FormMakeServicedByManufacturer(appIcon, oServiceLine.Description, false))
 						{

@@ -83,7 +83,7 @@ namespace WeltaRia
             {
                 // The percentage is printed with the default ToString, so it follows the current
                 // culture and shows as many decimals as the value carries.
-                strGroupOneLabel = oTax.GroupOneName + " - " + oTax.GetTotalTaxForGroup(CommonLibrary.ClientTaxCodeGroups.G1).ToString() + "%:";
+                strGroupOneLabel = oTax.GroupOneName + " - " + oTax.GetTotalTaxForGroup(CommonLibrary.ClientTaxCodeGroups.GroupOne).ToString() + "%:";
                 strGroupTwoLabel = oTax.GroupTwoName;
                 if (oTax.GroupTwoMultiplicative)
                 {
@@ -91,12 +91,12 @@ namespace WeltaRia
                     // ((g1 + g2 + 1) / (g1 + 1)) - 1. With G1 at 5 and G2 at 8, that is 1.13 /
                     // 1.05 - 1, about 0.0762, shown as "7.619...% (M):". This local hides the
                     // dTax2 field, so the field set through Tax2 is not read here.
-                    double dTax2 = (oTax.GetTotalTaxForGroup(CommonLibrary.ClientTaxCodeGroups.G2) / 100.0 + oTax.GetTotalTaxForGroup(CommonLibrary.ClientTaxCodeGroups.G1) / 100 + 1)
-                        / (oTax.GetTotalTaxForGroup(CommonLibrary.ClientTaxCodeGroups.G1) / 100 + 1) - 1;
+                    double dTax2 = (oTax.GetTotalTaxForGroup(CommonLibrary.ClientTaxCodeGroups.GroupTwo) / 100.0 + oTax.GetTotalTaxForGroup(CommonLibrary.ClientTaxCodeGroups.GroupOne) / 100 + 1)
+                        / (oTax.GetTotalTaxForGroup(CommonLibrary.ClientTaxCodeGroups.GroupOne) / 100 + 1) - 1;
                     strGroupTwoLabel += " - " + (dTax2 * 100).ToString() + "% (M):";
                 }
                 else
-                    strGroupTwoLabel += " - " + oTax.GetTotalTaxForGroup(CommonLibrary.ClientTaxCodeGroups.G2).ToString() + "%:";
+                    strGroupTwoLabel += " - " + oTax.GetTotalTaxForGroup(CommonLibrary.ClientTaxCodeGroups.GroupTwo).ToString() + "%:";
             }
 
             lineItemMasterContainer.GroupOneLabel = strGroupOneLabel;

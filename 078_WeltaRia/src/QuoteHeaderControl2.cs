@@ -2322,7 +2322,7 @@ namespace WeltaRia
 				}
 			}
 			// The drop is recorded for performance even when it was rejected or not a contact.
-			CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(CommonLibrary.PerformanceData.OperationType.ContactDragDrop, true, unchecked((ConfiguratorTypes)(-1)), 1, false);
+			CommonLibrary.PerformanceData.AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(CommonLibrary.PerformanceData.OperationType.ContactDraggingDropping, true, unchecked((ConfiguratorTypes)(-1)), 1, false);
 		}
 		#endregion
 

@@ -1017,8 +1017,8 @@ namespace WeltaRia
                 width = float.Parse(lied.RoughOpeningWidth);
                 height = float.Parse(lied.RoughOpeningHeight);
 
-                W = ZALDETIA.CommonLibrary.GeneralMath.ConvertDecimalToFraction(width, precision, ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.RoundNearest);
-                H = ZALDETIA.CommonLibrary.GeneralMath.ConvertDecimalToFraction(height, precision, ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.RoundNearest);
+                W = ZALDETIA.CommonLibrary.GeneralMath.ConvertDecimalToFraction(width, precision, ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.Nearest);
+                H = ZALDETIA.CommonLibrary.GeneralMath.ConvertDecimalToFraction(height, precision, ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.Nearest);
                 // Written as width first, then height, e.g. "35 1/2 X 59 1/4". Lines that are not
                 // window configurations get an empty rough opening.
                 this.RoughOpening = W + " X " + H;

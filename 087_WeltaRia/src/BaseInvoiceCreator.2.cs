@@ -400,7 +400,7 @@ namespace WeltaRia
 				{
 					// The label keeps the group one total as given, so a group one total of 5
 					// gives "GroupOneName - 5% :".
-					sTaxOneLabel = clientTaxCode.GroupOneName + " - " + clientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.One).ToString() + "% :";
+					sTaxOneLabel = clientTaxCode.GroupOneName + " - " + clientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupOne).ToString() + "% :";
 					sTaxTwoLabel = clientTaxCode.GroupTwoName + " - ";
 
 					
@@ -412,13 +412,13 @@ namespace WeltaRia
 						// 100, about 9.5238. The full double is printed with no rounding, so long
 						// decimals can appear on the label.
 						sTaxTwoLabel +=
-							((((clientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Two) / 100.0) + (clientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.One) / 100.0) + 1) / (clientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.One) / 100.0 + 1) - 1) * 100).ToString();
+							((((clientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupTwo) / 100.0) + (clientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupOne) / 100.0) + 1) / (clientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupOne) / 100.0 + 1) - 1) * 100).ToString();
 						// The "(M)" suffix marks the group two rate as multiplicative, so readers
 						// do not add it to the group one rate directly.
 						sTaxTwoLabel += "% (M) :";
 					}					
 					else
-						sTaxTwoLabel += clientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Two).ToString() + "% :";
+						sTaxTwoLabel += clientTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupTwo).ToString() + "% :";
 				}
 				else
 				{

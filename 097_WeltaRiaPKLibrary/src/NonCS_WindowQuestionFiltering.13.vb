@@ -261,13 +261,13 @@ Partial Public Class NonCS_WindowQuestionFiltering
 
         If Not IsNothing(allQuestList) Then
             For Each ql As Question In allQuestList
-                ql.StopType = StopTypeEnum.noStop
+                ql.StopType = StopTypeEnum.None
             Next
         End If
 
         If Not IsNothing(allDimensionList) Then
             For Each dl As Dimension In allDimensionList
-                dl.StopType = StopTypeEnum.noStop
+                dl.StopType = StopTypeEnum.None
             Next
         End If
     End Sub

@@ -429,10 +429,10 @@ namespace WeltaRia.TalbeNor
                             && tItem.ConfiguratorType == eTotalItem.ConfiguratorType
                             && tItem.OperationSubType == eTotalItem.OperationSubType)
                         {
-                            // Preference averages are re-weighted only for ROOM_DEFAULT_UPDATE,
+                            // Preference averages are re-weighted only for PreferencesUsed,
                             // using the use counts from before NumberUses is increased below. The
                             // order matters here.
-                            if (tItem.Operation == ZALDETIA.CommonLibrary.PerformanceData.OperationType.ROOM_DEFAULT_UPDATE)
+                            if (tItem.Operation == ZALDETIA.CommonLibrary.PerformanceData.OperationType.PreferencesUsed)
                             {
                                 #region Update total number of preferences
                                 foreach (ZALDETIA.CommonLibrary.PerformanceData.PreferenceTotalsInfo nPrefItem in tItem.PreferenceList)

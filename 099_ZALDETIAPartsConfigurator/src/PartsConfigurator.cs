@@ -195,7 +195,7 @@ namespace ZALDETIA.PartsConfigurator
                     {
                         BrandDatabaseType databaseType = BrandsHelper.Exists_PPlusDBFile(GeneralConstants.DEBUGProjectsDirectory + @"ZALDETIA\Configurators\ParadigmPlus\Configurator\Database\");
                         // The database file extension depends on the type detected in the folder.
-                        string prjDatabasePath = GeneralConstants.DEBUGProjectsDirectory + @"ZALDETIA\Configurators\ParadigmPlus\Configurator\Database\ParadigmPlus." + (databaseType == BrandDatabaseType.ACCDB ? "db3" : "mdb");
+                        string prjDatabasePath = GeneralConstants.DEBUGProjectsDirectory + @"ZALDETIA\Configurators\ParadigmPlus\Configurator\Database\ParadigmPlus." + (databaseType == BrandDatabaseType.SqlLite ? "db3" : "mdb");
 
                         oLocalBrandList = BrandsHelper.GetBrands(prjDatabasePath, false, BrandStatus.All, true, DBSecurity.GetLocalDBPassword(databaseType, prjDatabasePath));
                     }

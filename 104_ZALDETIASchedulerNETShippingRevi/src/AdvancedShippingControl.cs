@@ -935,7 +935,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                         group.WorkOrders.Clear();
                     group.WorkOrders.AddRange(m_oDataAccess.GetWorkOrdersForShippingConform(group.ID));
                 }
-                if (tmpShipment.Status != ShipmentStatus.Closed)
+                if (tmpShipment.Status != ShipmentStatus.Shipped)
                 {
                     frmShipmentComplete frm = new frmShipmentComplete(tmpShipment, m_oDataAccess, m_clsAppObject, m_oConfig);
 
@@ -1022,7 +1022,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                                 if (dr == DialogResult.Yes)
                                 {
                                     m_oDataAccess.UpdateInternalShipmentStatus(tmpShipment.ID, InternalShipmentStatus.Received);
-                                    m_oDataAccess.UpdateShipmentStatus(tmpShipment.ID, ShipmentStatus.Closed);
+                                    m_oDataAccess.UpdateShipmentStatus(tmpShipment.ID, ShipmentStatus.Shipped);
 
                                     tmpShipment.InternalShipmentStatus = InternalShipmentStatus.Received;
                                     dgvShipments.SelectedRows[0].Tag = tmpShipment;
@@ -1225,7 +1225,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
             if (oSelectedShipment == null || oSelectedShipment.WorkOrderGroups.Count <= 0)
             {
-                if (oSelectedShipment.Status == ShipmentStatus.Closed)
+                if (oSelectedShipment.Status == ShipmentStatus.Shipped)
                 {
                     ZALDETIABox.Show("All items have been scanned into selected shipment(s) !", "Warning", MessageBoxButtons.OK);
                 }
@@ -2350,12 +2350,12 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                     m_alShipments = m_oDataAccess.GetAllShipments(shipmentNumber, shipmentName, shipmentLoadDate, shippingBranchID, chkInTransit.Checked);
                     break;
                 case ShipmentView.OpenShipments:
-                    // The Open view means any status before Closed: Open, Loading and Loaded.
-                    statuses = new ShipmentStatus[] { ShipmentStatus.Open, ShipmentStatus.Loading, ShipmentStatus.Loaded };
+                    // The Open view means any status before Shipped: NotLoaded, PartiallyLoaded and Loaded.
+                    statuses = new ShipmentStatus[] { ShipmentStatus.NotLoaded, ShipmentStatus.PartiallyLoaded, ShipmentStatus.Loaded };
                     m_alShipments = m_oDataAccess.GetShipments(statuses, shipmentNumber, shipmentName, shipmentLoadDate, shippingBranchID, chkInTransit.Checked);
                     break;
                 case ShipmentView.ClosedShipments:
-                    statuses = new ShipmentStatus[] { ShipmentStatus.Closed };
+                    statuses = new ShipmentStatus[] { ShipmentStatus.Shipped };
                     m_alShipments = m_oDataAccess.GetShipments(statuses, shipmentNumber, shipmentName, shipmentLoadDate, shippingBranchID, chkInTransit.Checked);
                     break;
             }
@@ -2951,7 +2951,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
 
                 Shipment oSelectedShipment = (Shipment)row.Tag;
 
-                if (oSelectedShipment.Status != ShipmentStatus.Closed)
+                if (oSelectedShipment.Status != ShipmentStatus.Shipped)
                 {
                     if (e.Data.GetDataPresent(typeof(WorkOrderList)))
                     {

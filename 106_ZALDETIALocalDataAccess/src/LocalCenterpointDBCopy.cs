@@ -112,7 +112,7 @@ namespace ZALDETIA.LocalDataAccess
 
         private void PerformPreCopyOperations()
         {
-            if (m_eSourceType == DataProviderType.Jet)
+            if (m_eSourceType == DataProviderType.OleDb)
             {
                 IDbConnection oSourceConnection = DBFactory.GetConnection(m_eSourceType, DBFactory.GetConnectionString(m_eSourceType, m_sFileNameSource, DBFactory.GetPassword(m_eSourceType, m_sFileNameSource)));
                 oSourceConnection.Open();
@@ -124,7 +124,7 @@ namespace ZALDETIA.LocalDataAccess
 
         private void PerformPostCopyOperations()
         {
-            if (m_eTargetType == DataProviderType.SqlCe)
+            if (m_eTargetType == DataProviderType.SQLCE)
             {
                 IDbConnection oTargetConnection = DBFactory.GetConnection(m_eTargetType, DBFactory.GetConnectionString(m_eTargetType, m_sFileNameTarget, m_sDBPassword));
                 oTargetConnection.Open();

@@ -156,7 +156,7 @@ namespace ZALDETIA.LocalDataAccess
                             // For Access the date goes in as literal text wrapped in # marks,
                             // using a 12-hour clock with AM/PM. For example, 2:05 PM on 3 March
                             // 2021 becomes "#2021-03-03 02:05:00 PM#".
-                            if (m_eCenterpointDBType == DataProviderType.Access)
+                            if (m_eCenterpointDBType == DataProviderType.OleDb)
                             {
                                 string paramValue = rule.StartDate.ToString("yyyy-MM-dd hh:mm:ss tt");
                                 paramValue = "#" + paramValue + "#";
@@ -173,7 +173,7 @@ namespace ZALDETIA.LocalDataAccess
                             dbParameter.ParameterName = "@EndDate";
                             dbParameter.DbType = DbType.DateTime;
                             cmd.Parameters.Add(dbParameter);
-                            if (m_eCenterpointDBType == DataProviderType.Access)
+                            if (m_eCenterpointDBType == DataProviderType.OleDb)
                             {
                                 string paramValue = rule.EndDate.ToString("yyyy-MM-dd hh:mm:ss tt");
                                 paramValue = "#" + paramValue + "#";

@@ -182,7 +182,7 @@ namespace ZALDETIA.LocalDataAccess
 							// type reaches ExecuteReader with no command text.
 							switch(this.m_eCenterpointDBType)
 							{
-								case DataProviderType.Access:
+								case DataProviderType.OleDb:
 									// TOP 1 has no ORDER BY, so which of a user's several clients
 									// is reported is not fixed.
 									objCommand.CommandText = "SELECT C.ClientName, C.BillCity, C.BillState, C.BillPhone FROM Clients C INNER JOIN (SELECT TOP 1 ClientID FROM UsersToClients WHERE UserID = " + SQLHelper.GetGuidSyntax(this.m_eCenterpointDBType, UserID) + ") UserClient ON UserClient.ClientID = C.ClientID";

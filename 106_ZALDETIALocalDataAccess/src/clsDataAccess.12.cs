@@ -35,7 +35,7 @@ namespace ZALDETIA.LocalDataAccess
                 string sSQL = "";
                 // Access accepts only "TOP 1", SQLite takes "LIMIT 1" at the end, and the other
                 // providers are given "TOP (1)"; all select one row.
-                if (m_eCenterpointDBType == DataProviderType.Access)
+                if (m_eCenterpointDBType == DataProviderType.OleDb)
                 {
                     sSQL = "select top 1 * from MessageQueue where UserID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, gUserID);
                 }
@@ -927,10 +927,10 @@ namespace ZALDETIA.LocalDataAccess
                     // stays null, the command fails, and the catch gives an empty string.
                     switch (m_eCenterpointDBType)
                     {
-                        case DataProviderType.Access:
+                        case DataProviderType.OleDb:
                             sSQL = "SELECT TOP 1 " + Field.ToString() + " FROM Clients WHERE ClientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, ClientID);
                             break;
-                        case DataProviderType.SqlCe:
+                        case DataProviderType.SQLCE:
                             sSQL = "SELECT TOP (1) " + Field.ToString() + " FROM Clients WHERE ClientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, ClientID);
                             break;
                         case DataProviderType.SQLite:
@@ -1002,10 +1002,10 @@ namespace ZALDETIA.LocalDataAccess
 
                 switch (m_eCenterpointDBType)
                 {
-                    case DataProviderType.Access:
+                    case DataProviderType.OleDb:
                         sSQL = "SELECT TOP 1 ExtraField" + iField.ToString() + " FROM Clients WHERE ClientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, ClientID);
                         break;
-                    case DataProviderType.SqlCe:
+                    case DataProviderType.SQLCE:
                         sSQL = "SELECT TOP (1) ExtraField" + iField.ToString() + " FROM Clients WHERE ClientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, ClientID);
                         break;
                     case DataProviderType.SQLite:

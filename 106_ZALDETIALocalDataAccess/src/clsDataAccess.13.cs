@@ -626,7 +626,7 @@ namespace ZALDETIA.LocalDataAccess
 						{
 							// The Access provider needs joins in parentheses when there is more
 							// than one join, so it gets its own form of the same query.
-							if (m_eCenterpointDBType != DataProviderType.Access)
+							if (m_eCenterpointDBType != DataProviderType.OleDb)
 							{
 								oSelectSql = new StringBuilder("SELECT CTB.BrandID FROM ClientsToBrands CTB INNER JOIN UsersToClients UTC ON UTC.ClientID = CTB.ClientID INNER JOIN Brands on Brands.BrandID = CTB.BrandID WHERE UTC.UserID = {0} AND (Brands.BrandStatus is null or Brands.BrandStatus = 1)");
 							}

@@ -27,7 +27,7 @@ namespace ZALDETIA.LocalDataAccess
 
             if((clientSpecified == true) || (ClientID == null && userSpecified == true))
             {
-                if( BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.ClientOnly ||
+                if( BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.Client ||
                     BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.UserAndClient && userSpecified == false)
                 {
                     if(ClientID.HasValue)
@@ -39,7 +39,7 @@ namespace ZALDETIA.LocalDataAccess
 
             if(userSpecified)
             {
-                if(BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.UserOnly ||
+                if(BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.User ||
                     BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.UserAndClient && clientSpecified == false)
                 {
                     using(DbConnection conn = this.GetDBConnection())
@@ -301,12 +301,12 @@ namespace ZALDETIA.LocalDataAccess
                 DbConnection connection = GetDBConnection();
                 switch (m_eCenterpointDBType)
                 {
-                    case DataProviderType.MSSQL:
+                    case DataProviderType.SqlServer:
                         query = "select top 1 ClientsShipAddresses.ID from ClientsShipAddresses " +
                                 "where clientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, clientID) + " " +
                                 "order by DefaultShipAddress desc";
                         break;
-                    case DataProviderType.SQLCE40:
+                    case DataProviderType.SQLCE:
                         query = "select top (1) ClientsShipAddresses.ID from ClientsShipAddresses " +
                                 "where clientID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, clientID) + " " +
                                 "order by DefaultShipAddress desc";

@@ -118,7 +118,7 @@ namespace ZALDETIA.LocalDataAccess
                             // On SqlCe the plain UserName and UserPassword columns get a single
                             // space instead of the real values. The real values are stored only in
                             // the encrypted columns.
-                            if (m_eCenterpointDBType == DataProviderType.SqlCe)
+                            if (m_eCenterpointDBType == DataProviderType.SQLCE)
                             {
                                 drNew["UserName"] = " ";
                                 drNew["UserPassword"] = " ";
@@ -770,11 +770,11 @@ namespace ZALDETIA.LocalDataAccess
             string selectStatement = null;
             switch (m_eCenterpointDBType)
             {
-                case DataProviderType.SqlCe:
+                case DataProviderType.SQLCE:
                 case DataProviderType.OleDb:
                     selectStatement = MaxCount < 0 ? "Select" : "Select Top " + MaxCount.ToString();
                     break;
-                case DataProviderType.SQL:
+                case DataProviderType.SqlServer:
                     selectStatement = MaxCount < 0 ? "Select" : "Select Top (" + MaxCount.ToString() + ")";
                     break;
                 case DataProviderType.SQLite:

@@ -656,7 +656,7 @@ public partial class clsDataAccess : ZALDETIA.IDataAccess.IDataAccess
 			// null and the command is built without SQL.
 			switch (m_eCenterpointDBType)
 			{
-			case DataProviderType.SQLServer:
+			case DataProviderType.SqlServer:
 				text = "SELECT TOP 1 1 FROM (UsersToClients INNER JOIN Users ON Users.UserID = UsersToClients.UserID) INNER JOIN Clients ON Clients.ClientID = UsersToClients.ClientID WHERE Users.UserID = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, UserID) + " AND Clients.UseCustomerListPriceCodes IS NOT NULL AND Clients.UseCustomerListPriceCodes = 1";
 				break;
 			case DataProviderType.SQLite:

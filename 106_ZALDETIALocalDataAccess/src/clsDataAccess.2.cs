@@ -894,7 +894,7 @@ public partial class clsDataAccess : IDataAccess.IDataAccess
 							#region JET/MSSql SQL-Queries
 							// The SQL Server form nests the reason join inside parentheses; the
 							// other form chains plain joins.
-							if (dataProviderType == DataProviderType.SQL)
+							if (dataProviderType == DataProviderType.SqlServer)
 							{
 								sSQL = "SELECT DISTINCT RRCat.ID, RRCat.Name FROM " +
 									"RapidResponseCategories AS RRCat INNER JOIN " +

@@ -212,7 +212,7 @@ namespace ZALDETIA.LocalDataAccess
          {
             // The native bytes come back through the out argument and are copied onto the line
             // item afterwards.
-            UnitConfigurationHelper.LoadUnitConfigurationFromFile(unitConfigurationFilename, favorite.LineItemMaster, DesiredUnitConfigurationFormat.NativeFormat, out layoutOperation, out unitConfigurationNative, true, out containsLayoutMacro, m_oAppConfig.EnablePOFunctionality);
+            UnitConfigurationHelper.LoadUnitConfigurationFromFile(unitConfigurationFilename, favorite.LineItemMaster, DesiredUnitConfigurationFormat.Native, out layoutOperation, out unitConfigurationNative, true, out containsLayoutMacro, m_oAppConfig.EnablePOFunctionality);
             favorite.LineItemMaster.UnitConfigurationNative = unitConfigurationNative;
          }
       }

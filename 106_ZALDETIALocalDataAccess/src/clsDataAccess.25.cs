@@ -483,7 +483,7 @@ namespace ZALDETIA.LocalDataAccess {
                 }
 
                 //Handle the weird timing issue between the CP and Supplied database.
-                if (bReturn && oQD != null && m_eCenterpointDBType == DataProviderType.MSSQLServerCE)
+                if (bReturn && oQD != null && m_eCenterpointDBType == DataProviderType.SQLCE)
                 {
                     // Polls up to 40 times at 500 ms, at most 20 s, until the saved quote can be
                     // read back. This runs only on SQL Server CE and only after a successful save.
@@ -573,9 +573,9 @@ namespace ZALDETIA.LocalDataAccess {
                 DbParameter paramParentQuoteID = DBFactory.GetParameter(m_eCenterpointDBType);
                 DbParameter paramChildQuoteID = DBFactory.GetParameter(m_eCenterpointDBType);
                 DbParameter paramComment;
-                // Only MSSQLServer gets an NText parameter for Comment. Other providers use
+                // Only SqlServer gets an NText parameter for Comment. Other providers use
                 // DbType.String.
-                if (m_eCenterpointDBType == DataProviderType.MSSQLServer) { 
+                if (m_eCenterpointDBType == DataProviderType.SqlServer) { 
 			        paramComment= DBFactory.GetParameter(m_eCenterpointDBType, SqlDbType.NText);
                 }
                 else {

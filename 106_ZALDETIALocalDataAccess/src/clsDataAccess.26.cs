@@ -301,7 +301,7 @@ namespace ZALDETIA.LocalDataAccess
                 UnitConfigurationHelper.LoadUnitConfigurationFromFile
                 (
                     sUnitConfigPath + oLIM.LineItemMasterID.ToString(), oLIM,
-                    DesiredUnitConfigurationFormat.UseCash, out sUnitConfigurationWarnings, out aUnitConfigurationData, false,
+                    DesiredUnitConfigurationFormat.Native, out sUnitConfigurationWarnings, out aUnitConfigurationData, false,
                     out bLoadSavedLastContext, m_oAppConfig.EnablePOFunctionality
                 );
             }

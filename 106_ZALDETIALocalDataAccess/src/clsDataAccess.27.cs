@@ -121,10 +121,10 @@ namespace ZALDETIA.LocalDataAccess
                         this.SaveQuoteToCache(quote, false);
                     }
                 }
-                // On MSSQLServer2018 the method blocks until QuoteDataExists reports the quote,
+                // On SqlServer the method blocks until QuoteDataExists reports the quote,
                 // polling up to 40 times at 500 ms, so at most about 20 seconds; it still returns
                 // true if the data never appears.
-                if (result && quote != null && this.m_eCenterpointDBType == DataProviderType.MSSQLServer2018)
+                if (result && quote != null && this.m_eCenterpointDBType == DataProviderType.SqlServer)
                 {
                     int num = 0;
                     while (num < 40 && !QuoteDataExists(quote))

@@ -392,7 +392,7 @@ namespace ZALDETIA.LocalDataAccess
             {
                 // Access expects GUID literals in braces, while SQL Server expects them as quoted
                 // strings.
-                case DataProviderType.Access:
+                case DataProviderType.OleDb:
                     strSQL = strSQL + "{" + alClients[0].ClientID.ToString() + "}";
                     for (int i = 1; i < alClients.Count; i++)
                     {

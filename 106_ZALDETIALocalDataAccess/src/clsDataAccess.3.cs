@@ -887,7 +887,7 @@ namespace ZALDETIA.LocalDataAccess
                             brandExists &= new DirectoryInfo(sBrandDir).Exists;
                             // The brand counts as present only if both the folder exists and a
                             // brand database file is found in it.
-                            if (BrandsHelper.Exists_PPlusDBFile(sBrandDir) == BrandDatabaseType.Nonexistent)
+                            if (BrandsHelper.Exists_PPlusDBFile(sBrandDir) == BrandDatabaseType.NotFound)
                             {
                                 brandExists = false;
                             }

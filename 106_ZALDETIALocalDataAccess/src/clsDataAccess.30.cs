@@ -524,7 +524,7 @@ namespace ZALDETIA.LocalDataAccess
                         // than bound as a parameter, so its literal form depends on the provider.
                         sql = "select top 1 clientid from UsersToClients where userid = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, userID);
                     }; break;
-                case DataProviderType.SqlCe:
+                case DataProviderType.SQLCE:
                     {
                         sql = "select top (1) clientid from UsersToClients where userid = " + SQLHelper.GetGuidSyntax(m_eCenterpointDBType, userID);
                     } break;

@@ -202,7 +202,7 @@ namespace ZALDETIA.LocalDataAccess
             // gets the same LastUpdated.
             DbParameter timeStampParm = DBFactory.GetParameter(m_eCenterpointDBType);
             timeStampParm.DbType = DbType.DateTime;
-            if (m_eCenterpointDBType == DataProviderType.MSAccess)
+            if (m_eCenterpointDBType == DataProviderType.OleDb)
             {
                 //MS Access time parameters must be enclosed by "#".
                 string sTimeStamp = DateTime.Now.ToString("yyyy-MM-dd hh:mm:ss tt");
@@ -239,7 +239,7 @@ namespace ZALDETIA.LocalDataAccess
 
                 itemIDParm.Value = item.ID;
                 descriptionParameter.Value = item.Description;
-                if (m_eCenterpointDBType == DataProviderType.MSAccess)
+                if (m_eCenterpointDBType == DataProviderType.OleDb)
                 {
                     //MS Access dates must be enclosed in "#" characters
                     string sTimestamp = item.StartDate.ToString("yyyy-MM-dd hh:mm:ss tt");

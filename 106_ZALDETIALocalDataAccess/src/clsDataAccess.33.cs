@@ -264,12 +264,12 @@ namespace ZALDETIA.LocalDataAccess
 					// SQL Server Compact stores the two dates as OLE Automation doubles. For
 					// example, 1899-12-30 becomes 0.0 and 1900-01-01 becomes 2.0. SQLite gets
 					// DateTime values, with DateTime.MinValue written as NULL.
-					if( m_eCenterpointDBType == DataProviderType.ProviderType_SQLCE )
+					if( m_eCenterpointDBType == DataProviderType.SQLCE )
 					{
 						command.Parameters.Add( DBFactory.GetParameter( m_eCenterpointDBType , "@LastServerUpdate" , project.LastServerUpdate.ToOADate() ) );
 						command.Parameters.Add( DBFactory.GetParameter( m_eCenterpointDBType , "@GainedEntryDate" , project.GainedEntryDate.ToOADate() ) );
 					}
-					else if( m_eCenterpointDBType == DataProviderType.ProviderType_SQLite )
+					else if( m_eCenterpointDBType == DataProviderType.SQLite )
 					{
 						if( project.LastServerUpdate != DateTime.MinValue )
 							command.Parameters.Add( DBFactory.GetParameter( this.m_eCenterpointDBType , "@LastServerUpdate" , project.LastServerUpdate ) );

@@ -295,7 +295,7 @@ namespace ZALDETIA.LocalDataAccess
                 //use NText for SqlServerCe NText and String for SQLite
                 DbParameter noteParameter;
                 DbParameter extraParameter;
-                if (m_eCenterpointDBType == DataProviderType.SqlServerCe)
+                if (m_eCenterpointDBType == DataProviderType.SQLCE)
                 {
                     noteParameter = DBFactory.GetParameter(m_eCenterpointDBType, SqlDbType.NText);
                     simpleCommand.Parameters.Add(noteParameter);

@@ -452,8 +452,8 @@ namespace ZALDETIA.LocalDataAccess
         /// <returns>Database connection, or null</returns>
         private DbConnection GetDBConnection(string DatabaseFileName, string password, out DataProviderType type)
         {
-            type = DataProviderType.SqlCe35;
-            // When the file is missing, this returns null while still reporting SqlCe35 as the
+            type = DataProviderType.SQLCE;
+            // When the file is missing, this returns null while still reporting SQLCE as the
             // type, so callers must check for null rather than rely on the type.
             if (File.Exists(GetBPath(DatabaseFileName)))
             {
@@ -470,7 +470,7 @@ namespace ZALDETIA.LocalDataAccess
 
         private DbConnection GetDBConnection(string DatabaseFileName, out DataProviderType type)
         {
-            type = DataProviderType.SqlCe35;
+            type = DataProviderType.SQLCE;
             if (File.Exists(GetBPath(DatabaseFileName)))
             {
                 type = DBFactory.GetDataProviderType(GetBPath(DatabaseFileName));

@@ -128,8 +128,8 @@ namespace ZALDETIA.LocalDataAccess
 		/// <returns>True if the database contains these fields. False if it does not.</returns>
 		private bool CheckDBForUserNameField()
 		{
-			// For the Sdf provider the encrypted columns are taken as present without querying.
-			if (m_eCenterpointDBType == DataProviderType.Sdf) //Always true for server case
+			// For the SQLCE provider the encrypted columns are taken as present without querying.
+			if (m_eCenterpointDBType == DataProviderType.SQLCE) //Always true for server case
 			{
 				return true;
 			}

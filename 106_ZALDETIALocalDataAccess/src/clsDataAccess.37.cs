@@ -185,7 +185,7 @@ namespace ZALDETIA.LocalDataAccess
                 // cmd null, so the next line throws. The cases differ only in TOP/LIMIT syntax.
                 switch (m_eCenterpointDBType)
                 {
-                    case DataProviderType.SqlServerCE:
+                    case DataProviderType.SQLCE:
                         cmd = DBFactory.GetCommand(m_eCenterpointDBType, "SELECT TOP 1 1 FROM ClientsToInstallers WHERE ClientID = '" + gClientID.ToString() + "'", pplusConn);
                         break;
 

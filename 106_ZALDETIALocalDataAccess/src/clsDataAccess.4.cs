@@ -705,10 +705,10 @@ namespace ZALDETIA.LocalDataAccess {
 
                         try {
                             switch (m_eCenterpointDBType) {
-                                case ZALDETIA.CommonLibrary.DataProviderType.Access:
+                                case ZALDETIA.CommonLibrary.DataProviderType.OleDb:
                                     objCommand.CommandText = "SELECT TOP 1 MID,HasMachineCheckFile FROM MachineID" ;
                                     break;
-                                case ZALDETIA.CommonLibrary.DataProviderType.SQLServer:
+                                case ZALDETIA.CommonLibrary.DataProviderType.SqlServer:
                                     objCommand.CommandText = "SELECT TOP (1) MID,HasMachineCheckFile FROM MachineID";
                                     break;
                                 case ZALDETIA.CommonLibrary.DataProviderType.SQLite:
@@ -724,10 +724,10 @@ namespace ZALDETIA.LocalDataAccess {
                                 useHasMachineFile = true;
                             } catch {
                                 switch (m_eCenterpointDBType) {
-                                    case ZALDETIA.CommonLibrary.DataProviderType.Access:
+                                    case ZALDETIA.CommonLibrary.DataProviderType.OleDb:
                                         objCommand.CommandText = "SELECT TOP 1 MID FROM MachineID";
                                         break;
-                                    case ZALDETIA.CommonLibrary.DataProviderType.SQLServer:
+                                    case ZALDETIA.CommonLibrary.DataProviderType.SqlServer:
                                         objCommand.CommandText = "SELECT TOP (1) MID FROM MachineID";
                                         break;
                                     case ZALDETIA.CommonLibrary.DataProviderType.SQLite:

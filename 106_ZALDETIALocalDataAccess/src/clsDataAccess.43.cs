@@ -868,7 +868,7 @@ namespace ZALDETIA.LocalDataAccess
                             DbParameter parm2 = DBFactory.GetParameter(m_eCenterpointDBType);
                             // SQL Server Compact gets DateTime so the time of day is kept; the
                             // other providers are given Date.
-                            if (m_eCenterpointDBType == DataProviderType.SqlServerCe)
+                            if (m_eCenterpointDBType == DataProviderType.SQLCE)
                             {
                                 parm2.DbType = DbType.DateTime;
                             }

@@ -29,7 +29,7 @@ namespace ZALDETIA.LocalDataAccess
                 string sqlCommand;
                 // Only Access databases can carry the legacy layout. Other providers always select
                 // the encrypted and hashed columns.
-                if (m_eCenterpointDBType == DataProviderType.Access)
+                if (m_eCenterpointDBType == DataProviderType.OleDb)
                 {
                     if (m_bHaveNewUserNameFormat)
                     {
@@ -241,7 +241,7 @@ namespace ZALDETIA.LocalDataAccess
                     using (DbCommand oCommand = DBFactory.GetCommand(m_eCenterpointDBType, oSQL, oCN))
                     {
                         //Add the Parameters required to make the query run.
-                        if (m_eCenterpointDBType == DataProviderType.Access)
+                        if (m_eCenterpointDBType == DataProviderType.OleDb)
                         {
                             // Access receives the time as an OLE Automation date double; other
                             // providers receive the DateTime itself.

@@ -248,7 +248,7 @@ namespace ZALDETIA.LocalDataAccess
                         case DataProviderType.SqlServer:
                             sqlDto.Append("SELECT DISTINCT TOP " + contactsPerPage.ToString());
 							break;
-						case DataProviderType.SqlServerCE:
+						case DataProviderType.SQLCE:
 							sqlDto.Append("SELECT DISTINCT TOP (" + contactsPerPage.ToString() + ")");
 							break;
 						case DataProviderType.SQLite:
@@ -269,7 +269,7 @@ namespace ZALDETIA.LocalDataAccess
                                 case DataProviderType.SqlServer:
                                     sqlDto.Append("SELECT * FROM ( SELECT TOP " + lastPageSize.ToString() + " * FROM ( SELECT DISTINCT TOP " + (((currentPage - 1) * contactsPerPage) + contactsPerPage).ToString());
 									break;
-								case DataProviderType.SqlServerCE:
+								case DataProviderType.SQLCE:
 									sqlDto.Append("SELECT * FROM ( SELECT TOP (" + lastPageSize.ToString() + ") * FROM ( SELECT DISTINCT TOP (" + (((currentPage - 1) * contactsPerPage) + contactsPerPage).ToString() + ")");
 									break;
 								case DataProviderType.SQLite:
@@ -286,7 +286,7 @@ namespace ZALDETIA.LocalDataAccess
                                 case DataProviderType.SqlServer:
                                     sqlDto.Append("SELECT * FROM ( SELECT TOP " + contactsPerPage.ToString() + " * FROM ( SELECT DISTINCT TOP " + (((currentPage - 1) * contactsPerPage) + contactsPerPage).ToString());
 									break;
-								case DataProviderType.SqlServerCE:
+								case DataProviderType.SQLCE:
 									sqlDto.Append("SELECT * FROM ( SELECT TOP (" + contactsPerPage.ToString() + ") * FROM ( SELECT DISTINCT TOP (" + (((currentPage - 1) * contactsPerPage) + contactsPerPage).ToString() + ")");
 									break;
 								case DataProviderType.SQLite:

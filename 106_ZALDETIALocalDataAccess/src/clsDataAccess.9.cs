@@ -304,7 +304,7 @@ namespace ZALDETIA.LocalDataAccess
                             dbCmd.CommandText = "SELECT TOP 1 1 FROM DiscountBuckets WHERE StartDate IS NOT NULL OR EndDate IS NOT NULL";
                             break;
 
-                        case DataProviderType.SqlServerCe:
+                        case DataProviderType.SQLCE:
                             dbCmd.CommandText = "SELECT TOP (1) 1 FROM DiscountBuckets WHERE StartDate IS NOT NULL OR EndDate IS NOT NULL";
                             break;
 
@@ -333,7 +333,7 @@ namespace ZALDETIA.LocalDataAccess
                                 dbCmd.CommandText = "SELECT TOP 1 1 FROM Promotions WHERE StartDate IS NOT NULL OR StopDate IS NOT NULL";
                                 break;
 
-                            case DataProviderType.SqlServerCe:
+                            case DataProviderType.SQLCE:
                                 dbCmd.CommandText = "SELECT TOP (1) 1 FROM Promotions WHERE StartDate IS NOT NULL OR StopDate IS NOT NULL";
                                 break;
 

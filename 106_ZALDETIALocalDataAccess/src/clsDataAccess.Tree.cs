@@ -375,7 +375,7 @@ namespace ZALDETIA.LocalDataAccess
           // statement starts with no SELECT keyword.
           selectClause = numberOfQuotesLimit < 0 ? "Select" : "Select Top " + numberOfQuotesLimit.ToString();
           break;
-        case DataProviderType.SqlServerCe:
+        case DataProviderType.SQLCE:
           selectClause = numberOfQuotesLimit < 0 ? "Select" : "Select Top (" + numberOfQuotesLimit.ToString() + ")";
           break;
         case DataProviderType.SQLite:

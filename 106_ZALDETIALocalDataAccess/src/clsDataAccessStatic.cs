@@ -220,14 +220,14 @@ namespace ZALDETIA.LocalDataAccess
 
                 string theCommandString = string.Empty;
 
-                // Only Access, LocalSQLServer and SQLite get a SELECT prefix; for any other provider
+                // Only Access, SQLCE and SQLite get a SELECT prefix; for any other provider
                 // the text starts at WHERE and the command will fail.
                 switch (currentDBType)
                 {
-                    case DataProviderType.Access:
+                    case DataProviderType.OleDb:
                         theCommandString = "SELECT TOP 1 1 FROM Versions INNER JOIN Configurators ON Versions.ConfiguratorID = Configurators.ConfiguratorID ";
                         break;
-                    case DataProviderType.LocalSQLServer:
+                    case DataProviderType.SQLCE:
                         theCommandString = "SELECT TOP (1) 1 FROM Versions INNER JOIN Configurators ON Versions.ConfiguratorID = Configurators.ConfiguratorID ";
                         break;
                     case DataProviderType.SQLite:
@@ -314,7 +314,7 @@ namespace ZALDETIA.LocalDataAccess
                 oCmd.ExecuteNonQuery();
                 //wait 20 seconds for centerpoint mdb needing recompacting
                 //Prevented some odd problems with records being left in centerpoint sometimes after this step
-                if (tarDB == DataProviderType.Access)
+                if (tarDB == DataProviderType.OleDb)
                 {
                     // Access delete results may not be visible at once; poll up to 40 times at 500
                     // ms (about 20 seconds in total) until the table reads empty, then carry on
@@ -913,7 +913,7 @@ namespace ZALDETIA.LocalDataAccess
                 DataProviderType currentDBType = DBFactory.GetDataProviderType(databaseLocation);
                 // SQL Server Compact needs TOP with parentheses, SQLite takes LIMIT at the end;
                 // other providers get the bare form.
-                string sql = (currentDBType == DataProviderType.SQLite ? "SELECT" : "SELECT TOP " + (currentDBType == DataProviderType.LocalSQLServer ? "(1)" : "1")) +
+                string sql = (currentDBType == DataProviderType.SQLite ? "SELECT" : "SELECT TOP " + (currentDBType == DataProviderType.SQLCE ? "(1)" : "1")) +
                     " * FROM LeadTimeCodes WHERE [Code] = @Code";
                 if (codeType.HasValue)
                     sql += " AND [Type] = @Type";

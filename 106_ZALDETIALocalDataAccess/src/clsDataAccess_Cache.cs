@@ -900,7 +900,7 @@ namespace ZALDETIA.LocalDataAccess
 
             DbConnection m_Connection = this.GetDBConnection();
 
-            if (userContext == UserContexts.Distributor || userContext == UserContexts.Manufacturer)
+            if (userContext == UserContexts.Distributor || userContext == UserContexts.MCP)
             {
                 // 0 AS LicenseID must come back as an int, or the (int) cast below throws.
                 m_strSQL = "SELECT Applications.Name, 0 AS LicenseID FROM Applications";

@@ -592,18 +592,18 @@ namespace ZALDETIA.NonConfiguredParts
 				}//end if
 			}//end if
 
-			oLI.ListPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(listPrice, 0.01, GeneralMath.RoundDirection.Round), 2);
-			oLI.ManufacturerPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(mfrPrice, 0.01, GeneralMath.RoundDirection.Round), 2);
-			oLI.DealerPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dlrPrice, 0.01, GeneralMath.RoundDirection.Round), 2);
+			oLI.ListPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(listPrice, 0.01, GeneralMath.RoundDirection.Nearest), 2);
+			oLI.ManufacturerPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(mfrPrice, 0.01, GeneralMath.RoundDirection.Nearest), 2);
+			oLI.DealerPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dlrPrice, 0.01, GeneralMath.RoundDirection.Nearest), 2);
 			// The customer price always equals the dealer price here.
-			oLI.CustomerPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dlrPrice, 0.01, GeneralMath.RoundDirection.Round), 2);
-			oLI.OriginalDealerPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(OrigDlrPrice, 0.01, GeneralMath.RoundDirection.Round), 2);
-			oLI.OriginalListPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(OrigListPrice, 0.01, GeneralMath.RoundDirection.Round), 2);
-			oLI.OriginalManufacturerPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(OrigMfrPrice, 0.01, GeneralMath.RoundDirection.Round), 2);
+			oLI.CustomerPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dlrPrice, 0.01, GeneralMath.RoundDirection.Nearest), 2);
+			oLI.OriginalDealerPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(OrigDlrPrice, 0.01, GeneralMath.RoundDirection.Nearest), 2);
+			oLI.OriginalListPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(OrigListPrice, 0.01, GeneralMath.RoundDirection.Nearest), 2);
+			oLI.OriginalManufacturerPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(OrigMfrPrice, 0.01, GeneralMath.RoundDirection.Nearest), 2);
 			// Extended prices use oLI.Quantity, which both conversions set to 1.
-			oLI.ManufacturerExtendedPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(mfrPrice * oLI.Quantity, 0.01, GeneralMath.RoundDirection.Round), 2);
-			oLI.DealerExtendedPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dlrPrice * oLI.Quantity, 0.01, GeneralMath.RoundDirection.Round), 2);
-			oLI.CustomerExtendedPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dlrPrice * oLI.Quantity, 0.01, GeneralMath.RoundDirection.Round), 2);
+			oLI.ManufacturerExtendedPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(mfrPrice * oLI.Quantity, 0.01, GeneralMath.RoundDirection.Nearest), 2);
+			oLI.DealerExtendedPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dlrPrice * oLI.Quantity, 0.01, GeneralMath.RoundDirection.Nearest), 2);
+			oLI.CustomerExtendedPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dlrPrice * oLI.Quantity, 0.01, GeneralMath.RoundDirection.Nearest), 2);
 		}//end SetLineItemPrice
 
 		private void UseOldPrice(clsLineItem oLI, clsLineItem oOldLI, ref float listPrice, ref float dealerPrice)
@@ -622,13 +622,13 @@ namespace ZALDETIA.NonConfiguredParts
 
 		private void UseNewPrice(clsLineItem oLI, float listPrice, float dealerPrice)
 		{
-			oLI.ListPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(listPrice, 0.01, GeneralMath.RoundDirection.Round), 2);
-			oLI.ManufacturerPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dealerPrice, 0.01, GeneralMath.RoundDirection.Round), 2);
-			oLI.DealerPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dealerPrice, 0.01, GeneralMath.RoundDirection.Round), 2);
-			oLI.CustomerPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dealerPrice, 0.01, GeneralMath.RoundDirection.Round), 2);
-			oLI.ManufacturerExtendedPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dealerPrice * oLI.Quantity, 0.01, GeneralMath.RoundDirection.Round), 2);
-			oLI.DealerExtendedPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dealerPrice * oLI.Quantity, 0.01, GeneralMath.RoundDirection.Round), 2);
-			oLI.CustomerExtendedPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dealerPrice * oLI.Quantity, 0.01, GeneralMath.RoundDirection.Round), 2);
+			oLI.ListPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(listPrice, 0.01, GeneralMath.RoundDirection.Nearest), 2);
+			oLI.ManufacturerPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dealerPrice, 0.01, GeneralMath.RoundDirection.Nearest), 2);
+			oLI.DealerPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dealerPrice, 0.01, GeneralMath.RoundDirection.Nearest), 2);
+			oLI.CustomerPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dealerPrice, 0.01, GeneralMath.RoundDirection.Nearest), 2);
+			oLI.ManufacturerExtendedPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dealerPrice * oLI.Quantity, 0.01, GeneralMath.RoundDirection.Nearest), 2);
+			oLI.DealerExtendedPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dealerPrice * oLI.Quantity, 0.01, GeneralMath.RoundDirection.Nearest), 2);
+			oLI.CustomerExtendedPrice = Math.Round(ZALDETIA.CommonLibrary.GeneralMath.RoundDouble(dealerPrice * oLI.Quantity, 0.01, GeneralMath.RoundDirection.Nearest), 2);
 		}//end UseNewPrice
 	}//end class
 }//end namespace

@@ -807,7 +807,7 @@ namespace ZALDETIA.NonConfiguredParts
 
         public TranslatorReturnCodes TranslateLineItemDescription(ref string paramsSerialization)
         {
-            return TranslatorReturnCodes.Ok;
+            return TranslatorReturnCodes.Success;
         }
 
         public string ClientInfo

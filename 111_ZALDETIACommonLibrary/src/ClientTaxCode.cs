@@ -10,13 +10,7 @@ namespace ZALDETIA.CommonLibrary
 	/// Values are stored as plain integers in both XML and binary form, so the numbers must not
 	/// change.
 	/// </summary>
-	public enum ClientTaxCodeGroups : int {GroupOne=1,GroupTwo=2,GroupThree=3,Tax1=GroupOne,Tax2=GroupTwo,One=GroupOne,Zero=0,
-        // appended for 078 MasterControlQoute (h078b)
-        G1 = GroupOne,
-        G2 = GroupTwo,
-        // Named by 087 (the invoice XML creator) (appended).
-        Two = GroupTwo
-};
+	public enum ClientTaxCodeGroups : int {GroupOne=1,GroupTwo=2,GroupThree=3};
 
 	/// <summary>
 	/// This object stores data about a tax code.

@@ -153,7 +153,7 @@ namespace ZALDETIA.CommonLibrary
             Amount = 32,
             CustomerListPricePreCalculated = 64,
             Tiered = 128,
-            LineItemMaster_AllManufacturerTier = 512, LineItemMaster_PerManufacturerTier = 1024, LineItemMaster_Tiered = Tiered,
+            LineItemMaster_AllManufacturerTier = 512, LineItemMaster_PerManufacturerTier = 1024,
             // Members the business logic names (appended).
             CustomerPromotionTier = 2048,
             // 214's discount code dialog: codes that multiply rather than take an amount.

@@ -11,8 +11,6 @@ namespace ZALDETIA.CommonLibrary
     {
         Native,
         XML,
-        NoPreference,
-        NativeFormat = Native,
-        UseCash = Native
+        NoPreference
     }
 }

@@ -78,9 +78,7 @@ namespace ZALDETIA.CommonLibrary
     public enum SetupChargeDiscountTypes
     {
         CalculatedFromLine, // Base them on a quote line
-        FromDiscountCode, // Base them on the global setup charge discount code
-        DiscountCode = FromDiscountCode,
-        AutomaticallyCalculated = CalculatedFromLine
+        FromDiscountCode // Base them on the global setup charge discount code
     }
 
     public enum SetupChargePriceTypes
@@ -119,11 +117,8 @@ namespace ZALDETIA.CommonLibrary
         Parts = 4,
         StockUnits = 8,
         SqlToAccess = 16,
-        Sql_To_Access_Databases = SqlToAccess,
         // Use power of 2 values for each database name 
         SqlServerAndSharedPKFile = 32,
-        // 059's ConfiguratorFilePaths names the PK database's flag.
-        PKDatabase = PK,
         // Named by the parts configurator (099): the application folder itself is shared (no app-server specific one).
         App = 64
     }
@@ -214,14 +209,12 @@ namespace ZALDETIA.CommonLibrary
         HardStop = 2,
         DontAllowCertify = 3,
         DontAllowOrder = 4,
-        Hard = HardStop,
         Stop = 5,
         Alert = 6,
         Required = 7,
         Default = 8,
         ZeroQuestion = 9,
         WarnOnce = 10,
-        NoStop = None,
         Queued = 11,
         FailedBacked = 12,
         Locked = 13,
@@ -264,11 +257,7 @@ namespace ZALDETIA.CommonLibrary
         NewLevel = 124,
         SameLevel = 125,
         // Named by the line configurators (139, 225, 254).
-        NonStop = None, PriceStop = 126, StopBeforeAndAfter = 127,
-        // Named by 138.
-        estNoStop = None,
-        // Named by the older DEC controls (243).
-        normal = None,
+        PriceStop = 126, StopBeforeAndAfter = 127,
         // Named by the configurator's screens (132).
         CWFIX = 129,
         SoftAlert = 130,
@@ -279,9 +268,6 @@ namespace ZALDETIA.CommonLibrary
         NA = 134,
         Recommended = 135,
         Resolving = 136,
-        // Named by the configurator's screens (132).
-        CannotCertify = DontAllowCertify,
-        CannotOrder = DontAllowOrder,
         // Named by 059's window and door configurator (appended).
         DoNotSendToOrders = 137,
         Incomplete = 138,
@@ -360,14 +346,12 @@ namespace ZALDETIA.CommonLibrary
         CompleteOnOrder,
         CustomProcess = 15,
         CustomProcessTask = 16,
-        Appointment = ScheduleAppointment,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         Custom = 17, GenerateFinalDrawings, Order, StartFabrication,
-        QuoteStatus = SetQuoteStatus,
         CustomProccess = CustomProcess,
         Email = 21, SQL = 22, Tasklist = 23, CreateStartEngineeringFolder = 24, Main = 25, CustomProcessStart = 26,
         // Named by 219 (the workflow screens).
-        CustomTask = CustomProcessTask, EngineeringProcess = StartEngineering,
+        CustomTask = CustomProcessTask,
         Authorized_Exception = 27, Discount_Eligibility_RFH_Retail_Size = 28, Exceptional_Discount = 29, External_Task = 30,
         Generic_Discount = 31, Internal_External_Task = 32, Loyalty_Discount = 33, Milestone = 34, Placeholder = 35,
         Regular_Discount = 36, Regular_Task = 37,
@@ -400,13 +384,10 @@ namespace ZALDETIA.CommonLibrary
         DMS = 2,
         Production = 3,
         NotApplicable = 4,
-        Distributor = DCP,
-        Manufacturer = MCP,
         Default = 5,
         Internal = 6,
         Staging = 7,
-        None = NotApplicable,
-        Standard = 8, Contractor = 9, Normal = Standard, Dealer = DCP,
+        Standard = 8, Contractor = 9, Normal = Standard,
         FENMERO = 10,
         QSR = 11,
         ManualItem = 12,
@@ -430,7 +411,9 @@ namespace ZALDETIA.CommonLibrary
         // appended for 078 MasterControlQoute (h078b)
         ZALDETIAUser = 24,
         // Named by 091 (the XML EDI import) (appended).
-        QuickQuote = 25
+        QuickQuote = 25,
+        // Named by 106 (the local database: like a manufacturer, a distributor takes every application's licence).
+        Distributor = 26
     }
 
     public enum UserInfoTabEnum
@@ -456,10 +439,7 @@ namespace ZALDETIA.CommonLibrary
         PK,
         VersionID = 3,
         PKConfigurator = PK,
-        BrandCatalog = Catalog, CentralizedProductFiltering = CentralizedProductFilterVersion, Product = PK,
-        // Names the administrative screens (214) use.
-        CatalogVersion = Catalog, CATALOG = Catalog, PKMedia = Catalog, Brand = Catalog,
-        ProductFilterVersion = CentralizedProductFilterVersion, ProductFilter = CentralizedProductFilterVersion, PRODUCT_FILTER = CentralizedProductFilterVersion
+        Product = PK
     }
 
     /// <summary>
@@ -551,8 +531,7 @@ namespace ZALDETIA.CommonLibrary
         Always = 0,
         Manufacturer,
         ClientHasInstaller,
-        QuoteLeadTimeAndCustomLineInstallable,
-        ClientHasInstallers = ClientHasInstaller
+        QuoteLeadTimeAndCustomLineInstallable
     }
 
     public enum WorkflowLinkTypes
@@ -595,12 +574,7 @@ namespace ZALDETIA.CommonLibrary
         CultureNotImplemented,
         NoAction = 3,
         UNKNOWN,
-        // Named by 138.
-        NoError = Success,
-        // Named by 107.
-        Ok = Success,
         // Named by 059's window and door configurator (appended).
-        Successful = Success,
         UnknownError = UNKNOWN
     }
 
@@ -616,11 +590,7 @@ namespace ZALDETIA.CommonLibrary
     {
         NoChange,
         Yes,
-        No,
-        // Named by 078 (CenterpointQuoteControls).
-        True = Yes, False = No,
-        // Named by 233's pricing global changes (the customer/dealer IS taxable: exempt is No).
-        Exempt = No, Taxable = Yes
+        No
     }
 
     public enum TaxCalculationTypes
@@ -638,10 +608,7 @@ namespace ZALDETIA.CommonLibrary
         CustomerTax1 = 0,
         CustomerTax2,
         DealerTax1,
-        DealerTax2,
-        CustomerTax1Rate = CustomerTax1, CustomerTax2Rate = CustomerTax2, DealerTax1Percent = DealerTax1, DealerTax2Percent = DealerTax2,
-        // The quote's Tax1 to Tax4: customer taxes 1 and 2, dealer taxes 1 and 2 (Pricing.UpdateTaxes takes no other field).
-        Tax1 = CustomerTax1, Tax2 = CustomerTax2, Tax3 = DealerTax1, Tax4 = DealerTax2
+        DealerTax2
     }
 
     /// <summary>

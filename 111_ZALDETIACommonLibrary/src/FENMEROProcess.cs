@@ -283,9 +283,7 @@ namespace ZALDETIA.CommonLibrary
             PKEditor,
             BomGenerator,
             PKTestHarness,
-            CreateLocalDatabase,
-            // The vendor system: the quoting client started in vendor mode.
-            CHIP = Centerpoint
+            CreateLocalDatabase
         }
 
         #endregion Launch
@@ -314,7 +312,6 @@ namespace ZALDETIA.CommonLibrary
         {
             Success,
             FileNotFound,
-            ProcessLaunched = Success,
             LaunchProcessFailedAccessDenied = 2
         }
     }

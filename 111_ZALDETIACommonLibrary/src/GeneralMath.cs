@@ -27,20 +27,10 @@ namespace ZALDETIA.CommonLibrary
 			/// Rounds up to the next higher number.
 			/// </summary>
 			Up,
-			// 070's name for Down.
-			RoundDown = Down,
-			// The grille patterns' name for Up.
-			RoundUp = Up,
-			// The PK libraries' names for rounding to the nearest (appended).
-			Closest = Nearest, Normal = Nearest,
 		    // Members the PK libraries name (appended).
 		    rdDown = 8,
 		    rdNearest = 9,
-		    rdUp = 10,
-		    // Named by 087 (the invoice XML creator) (appended).
-		    RoundNearest = Nearest,
-            // Named by 107.
-            Round = Nearest
+		    rdUp = 10
 		}
 
 		/// <summary>

@@ -12,8 +12,6 @@ namespace ZALDETIA.CommonLibrary
         OK,
         Cancel,
         None,
-        // Named by 009 (Form1).
-        NoButton = None,
         // Named by 070 (QuoteBook: the pending-booking message, OK only).
         Button2 = 5
     }

@@ -451,7 +451,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 				var json = Newtonsoft.Json.JsonConvert.SerializeObject(dto, new Newtonsoft.Json.JsonSerializerSettings() { Formatting = Newtonsoft.Json.Formatting.Indented });
 
 
-				SendUpdateMessage(ApiMessageKeyType.CreditMemo, cm.CreditMemoID.ToString(), "fenmero/v1/creditmemo", json, "POST");
+				SendUpdateMessage(ApiMessageKeyType.CreditMemoID, cm.CreditMemoID.ToString(), "fenmero/v1/creditmemo", json, "POST");
 			}
 
 		}

@@ -223,7 +223,7 @@ namespace ZALDETIA.RemoteDataAccessSQL {
                 if ((DataToRetrieve & CurrentConfiguratorVersionData.CUR_BRAND_LIST) != 0) {
                     // For any other filter type the user is treated as having access to all
                     // brands, and the brand list stays null.
-                    if (brandFilterType == BrandFilterType.UserOnly || brandFilterType == BrandFilterType.All) {
+                    if (brandFilterType == BrandFilterType.User || brandFilterType == BrandFilterType.All) {
                         userBrandstemp = new List<int>();
                         using (SqlCommand oCmd = new SqlCommand("SELECT BrandID FROM UsersToBrands WHERE UserID = @UserID", conn)) {
                             oCmd.CommandType = System.Data.CommandType.Text;

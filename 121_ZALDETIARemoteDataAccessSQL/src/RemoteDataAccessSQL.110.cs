@@ -222,7 +222,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 bool firstWhere = true;
                 // firstWhere starts as true even though a WHERE is already present. What
                 // GetWhereCondition appends depends on that flag.
-                Clients.GetWhereCondition(ref sSql, searchFields, ref firstWhere, searchShipAddresses, DataProviderType.MSSQL);
+                Clients.GetWhereCondition(ref sSql, searchFields, ref firstWhere, searchShipAddresses, DataProviderType.SqlServer);
             }
 
             if (parentClientID != Guid.Empty)

@@ -366,7 +366,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 });
 
             // The message is keyed by ClientID and posted to the client endpoint.
-            SendUpdateMessage(ApiMessageKeyType.Client, client.ClientID.ToString(), "fenmero/v1/client", clientString, "POST");
+            SendUpdateMessage(ApiMessageKeyType.ClientID, client.ClientID.ToString(), "fenmero/v1/client", clientString, "POST");
         }
 
         /// <summary>
@@ -376,7 +376,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         public void SendClientDelete(Guid clientID)
         {
             // The delete uses the internal Guid, through the byinternalid route.
-            SendDeleteMessage(ApiMessageKeyType.Client, clientID.ToString(), $"fenmero/v1/client/{clientID}/byinternalid");
+            SendDeleteMessage(ApiMessageKeyType.ClientID, clientID.ToString(), $"fenmero/v1/client/{clientID}/byinternalid");
         }
 
         #endregion
@@ -403,7 +403,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
         public void SendGroupDelete(Guid groupID)
         {
-            SendDeleteMessage(ApiMessageKeyType.Group, groupID.ToString(), $"fenmero/v1/group/{groupID}");
+            SendDeleteMessage(ApiMessageKeyType.GroupID, groupID.ToString(), $"fenmero/v1/group/{groupID}");
         }
 
         #endregion
@@ -414,7 +414,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         {
             // The permission name goes into the query string, so it is URL-encoded. Names with
             // spaces or ampersands would otherwise break the query.
-            SendDeleteMessage(ApiMessageKeyType.SecurityPermission, securityPermissionName, $"fenmero/v1/securitysetting?name={HttpUtility.UrlEncode(securityPermissionName)}");
+            SendDeleteMessage(ApiMessageKeyType.SecurityPermissionName, securityPermissionName, $"fenmero/v1/securitysetting?name={HttpUtility.UrlEncode(securityPermissionName)}");
         }
 
         #endregion
@@ -450,10 +450,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 // delete.
                 if (forClient)
                 {
-                    SendDeleteMessage(ApiMessageKeyType.ClientContact, contact.ClientContactID.ToString(), $"fenmero/v1/clienttoclientcontact?clientId={clientID}&clientContactId={contact.ClientContactID}");
+                    SendDeleteMessage(ApiMessageKeyType.ClientContactID, contact.ClientContactID.ToString(), $"fenmero/v1/clienttoclientcontact?clientId={clientID}&clientContactId={contact.ClientContactID}");
                 }
 
-                SendDeleteMessage(ApiMessageKeyType.ClientContact, contact.ClientContactID.ToString(), $"fenmero/v1/clientcontact/{contact.ClientContactID}");
+                SendDeleteMessage(ApiMessageKeyType.ClientContactID, contact.ClientContactID.ToString(), $"fenmero/v1/clientcontact/{contact.ClientContactID}");
             }
         }
 
@@ -467,7 +467,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <param name="ID">The ID of the Shipping Branch to delete.</param>
         public void SendShippingBranchDelete(Guid ID)
         {
-            SendDeleteMessage(ApiMessageKeyType.ShippingBranch, ID.ToString(), $"fenmero/v1/shippingbranch/{ID}");
+            SendDeleteMessage(ApiMessageKeyType.ShippingBranchID, ID.ToString(), $"fenmero/v1/shippingbranch/{ID}");
         }
 
         #endregion
@@ -480,7 +480,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <param name="ID">The ID of the Shipping Method to delete.</param>
         public void SendShippingMethodDelete(Guid ID)
         {
-            SendDeleteMessage(ApiMessageKeyType.ShippingMethod, ID.ToString(), $"fenmero/v1/shippingMethod/{ID}");
+            SendDeleteMessage(ApiMessageKeyType.ShippingMethodID, ID.ToString(), $"fenmero/v1/shippingMethod/{ID}");
         }
 
         #endregion
@@ -493,7 +493,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <param name="ID">The ID of the Shipping Zone to delete.</param>
         public void SendShippingZoneDelete(Guid ID)
         {
-            SendDeleteMessage(ApiMessageKeyType.ShippingZone, ID.ToString(), $"fenmero/v1/shippingZone/{ID}");
+            SendDeleteMessage(ApiMessageKeyType.ShippingZoneID, ID.ToString(), $"fenmero/v1/shippingZone/{ID}");
         }
 
         #endregion
@@ -506,7 +506,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <param name="ID">The ID of the Sales Rep to delete.</param>
         public void SendSalesRepDelete(Guid ID)
         {
-            SendDeleteMessage(ApiMessageKeyType.SalesRep, ID.ToString(), $"fenmero/v1/salesrep/{ID}");
+            SendDeleteMessage(ApiMessageKeyType.SalesRepID, ID.ToString(), $"fenmero/v1/salesrep/{ID}");
         }
 
         #endregion
@@ -519,7 +519,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <param name="ID">The ID of the PayTerms to delete.</param>
         public void SendPayTermsDelete(Guid ID)
         {
-            SendDeleteMessage(ApiMessageKeyType.PayTerm, ID.ToString(), $"fenmero/v1/payterm/{ID}");
+            SendDeleteMessage(ApiMessageKeyType.PayTermID, ID.ToString(), $"fenmero/v1/payterm/{ID}");
         }
 
         #endregion
@@ -532,7 +532,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <param name="ID">The ID of the Sales territory to delete.</param>
         public void SendSalesTerritoryDelete(int ID)
         {
-            SendDeleteMessage(ApiMessageKeyType.SalesTerritory, ID.ToString(), $"fenmero/v1/salesterritory/{ID}");
+            SendDeleteMessage(ApiMessageKeyType.SalesTerritoryID, ID.ToString(), $"fenmero/v1/salesterritory/{ID}");
         }
 
         #endregion
@@ -545,7 +545,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <param name="orderTypeID">The ID of the Order Type to delete.</param>
         public void SendOrderTypeDelete(int orderTypeID)
         {
-            SendDeleteMessage(ApiMessageKeyType.OrderType, orderTypeID.ToString(), $"fenmero/v1/ordertype/{orderTypeID}");
+            SendDeleteMessage(ApiMessageKeyType.OrderTypeID, orderTypeID.ToString(), $"fenmero/v1/ordertype/{orderTypeID}");
         }
 
         #endregion
@@ -558,7 +558,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         /// <param name="ID">The ID of the Business Segment to delete.</param>
         public void SendBusinessSegmentDelete(int ID)
         {
-            SendDeleteMessage(ApiMessageKeyType.BusinessSegment, ID.ToString(), $"fenmero/v1/businesssegment/{ID}");
+            SendDeleteMessage(ApiMessageKeyType.BusinessSegmentID, ID.ToString(), $"fenmero/v1/businesssegment/{ID}");
         }
 
         #endregion

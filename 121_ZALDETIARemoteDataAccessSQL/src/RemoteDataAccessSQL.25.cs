@@ -392,7 +392,7 @@ public partial class RemoteDataAccessSQL : IDataAccess.ARemoteDataAccessSQL
                 var data = SerializeObject(new { ID = iID, Name = customSetupCharge.Name.Trim(), Description = customSetupCharge.Description.Trim().Length > 0 ? customSetupCharge.Description.Trim() : null, customSetupCharge.ListPrice, customSetupCharge.DealerPrice, CustomSetupChargeType = (int)customSetupCharge.CustomSetupChargeType, Active = Convert.ToByte(customSetupCharge.Active), Deleted = Convert.ToByte(customSetupCharge.Deleted), DealerTaxable = Convert.ToInt32(customSetupCharge.DealerTaxable) }, new JsonSerializerSettings { Formatting = Formatting.Indented });
                 // Updates pass the ID as the key. Inserts pass null, so the receiver treats the
                 // record as new.
-                SendUpdateMessage(SeparationMode.ApiMessageKeyType.CustomSetupChargeUpdate, bUpdate ? iID.ToString() : null, "fenmero/v1/customsetupcharge", data, "POST");
+                SendUpdateMessage(SeparationMode.ApiMessageKeyType.CustomSetupChargeID, bUpdate ? iID.ToString() : null, "fenmero/v1/customsetupcharge", data, "POST");
             }
 
             return iID;

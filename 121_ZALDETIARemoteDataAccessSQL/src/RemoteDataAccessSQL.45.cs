@@ -270,7 +270,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     oInfo.QuoteNumber = (string)oReader["QuoteNumber"];
                     oInfo.Client = (Guid)oReader["ClientID"];
                     oInfo.ClientName = oReader.IsDBNull(oReader.GetOrdinal("ClientName")) ? string.Empty : (string)oReader["ClientName"];
-                    oInfo.UserContext = (UserContexts)(oReader.IsDBNull(oReader.GetOrdinal("UserContext")) ? (int)UserContexts.None : Convert.ToInt32(oReader["UserContext"]));
+                    oInfo.UserContext = (UserContexts)(oReader.IsDBNull(oReader.GetOrdinal("UserContext")) ? (int)UserContexts.NotApplicable : Convert.ToInt32(oReader["UserContext"]));
                     oInfo.Segment = (oReader.IsDBNull(oReader.GetOrdinal("ConstructionType")) ? 0 : Convert.ToInt32(oReader["ConstructionType"]));
                     oInfo.OrderType = (oReader.IsDBNull(oReader.GetOrdinal("ConstructionSubType")) ? 0 : Convert.ToInt32(oReader["ConstructionSubType"]));
                     if (oReader["WorkflowQueueStatus"] == System.DBNull.Value)

@@ -131,11 +131,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
     // After the price mod conversions, the "New" tables also get a HasData flag, and instruction
     // tables always get a V2 flag. These @...HasData names must match the ones checked in the
     // clearing and copy sections.
-    if (sTableName == "LineItemPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemPriceModsPhase1))
+    if (sTableName == "LineItemPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemPriceMods))
                  {
                      AddArchiveTableHasDataVariable(sb, indent, "LineItemPriceModsNew", sArchiveDatabaseNameWithFourPartNameIfAppropriate);
                  }
-                 else if (sTableName == "LineItemCustomerPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemCustomerPriceModsPhase1))
+                 else if (sTableName == "LineItemCustomerPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemCustomerPriceMods))
                  {
                      AddArchiveTableHasDataVariable(sb, indent, "LineItemCustomerPriceModsNew", sArchiveDatabaseNameWithFourPartNameIfAppropriate);
                  }
@@ -158,11 +158,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                  // After a conversion, the clearing step is gated on the flag for the "New" table
                  // rather than the original one.
-                 if (sTableName == "LineItemPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemPriceModsPhase1))
+                 if (sTableName == "LineItemPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemPriceMods))
                  {
                      sTableToOperateOn = "LineItemPriceModsNew";
                  }
-                 else if (sTableName == "LineItemCustomerPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemCustomerPriceModsPhase1))
+                 else if (sTableName == "LineItemCustomerPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemCustomerPriceMods))
                  {
                      sTableToOperateOn = "LineItemCustomerPriceModsNew";
                  }
@@ -182,12 +182,12 @@ namespace ZALDETIA.RemoteDataAccessSQL
                      sIDColumn = "QuoteID";
                      sComparisonColumn = null;
                  }
-                 else if (sTableName == "LineItemPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemPriceModsPhase1))
+                 else if (sTableName == "LineItemPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemPriceMods))
                  {
                      sIDColumn = "LineItemIDInt";
                      sComparisonColumn = "LineItemIDInt";
                  }
-                 else if (sTableName == "LineItemCustomerPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemCustomerPriceModsPhase1))
+                 else if (sTableName == "LineItemCustomerPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemCustomerPriceMods))
                  {
                      sIDColumn = "LineItemIDInt";
                      sComparisonColumn = "LineItemIDInt";
@@ -252,11 +252,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
                  // Check if the archive table for this driving table has data
                  AddArchiveTableHasDataHandling(sb, indent, sTableName, CenterpointOrFENMERODatabaseConnection, sArchiveDatabaseNameWithFourPartNameIfAppropriate, tta, false, CenterpointOrFENMERODatabaseTransaction);
 
-                 if (sTableName == "LineItemPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemPriceModsPhase1))
+                 if (sTableName == "LineItemPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemPriceMods))
                  {
                      AddArchiveTableHasDataHandling(sb, indent, "LineItemPriceModsNew", CenterpointOrFENMERODatabaseConnection, sArchiveDatabaseNameWithFourPartNameIfAppropriate, tta, true, CenterpointOrFENMERODatabaseTransaction);
                  }
-                 else if (sTableName == "LineItemCustomerPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemCustomerPriceModsPhase1))
+                 else if (sTableName == "LineItemCustomerPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemCustomerPriceMods))
                  {
                      AddArchiveTableHasDataHandling(sb, indent, "LineItemCustomerPriceModsNew", CenterpointOrFENMERODatabaseConnection, sArchiveDatabaseNameWithFourPartNameIfAppropriate, tta, true, CenterpointOrFENMERODatabaseTransaction);
                  }
@@ -479,11 +479,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
              {
                  string sTableName = tta.TableName;
                  AddArchiveTableDeletionStatement(sb, indent, sArchiveDatabaseNameWithFourPartNameIfAppropriate, sTableName);
-    if (sTableName == "LineItemPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemPriceModsPhase1))
+    if (sTableName == "LineItemPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemPriceMods))
                  {
                      AddArchiveTableDeletionStatement(sb, indent, sArchiveDatabaseNameWithFourPartNameIfAppropriate, "LineItemPriceModsNew");
                  }
-                 else if (sTableName == "LineItemCustomerPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemCustomerPriceModsPhase1))
+                 else if (sTableName == "LineItemCustomerPriceMods" && HasDeferredConversionCompleted(DeferredConversion.LineItemCustomerPriceMods))
                  {
                      AddArchiveTableDeletionStatement(sb, indent, sArchiveDatabaseNameWithFourPartNameIfAppropriate, "LineItemCustomerPriceModsNew");
                  }
@@ -586,7 +586,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                  if (AppConfig != null && AppConfig.DataSyncConfiguration.SyncDiscountsAndChargesDataToERP)
                  {
                      string json = JsonConvert.SerializeObject(new { ID = creditMemoType.ID, Name = creditMemoType.Name }, new JsonSerializerSettings() { Formatting = Newtonsoft.Json.Formatting.Indented });
-                     SendUpdateMessage(SeparationMode.ApiMessageKeyType.CreditMemoTypeApi, creditMemoType.ID.ToString(), "fenmero/v1/creditmemotype", json, "POST");
+                     SendUpdateMessage(SeparationMode.ApiMessageKeyType.CreditMemoTypeID, creditMemoType.ID.ToString(), "fenmero/v1/creditmemotype", json, "POST");
                  }
 
                  return true;
@@ -611,7 +611,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
              // throwing.
              if (AppConfig != null && AppConfig.DataSyncConfiguration.SyncDiscountsAndChargesDataToERP)
              {
-                 SendDeleteMessage(SeparationMode.ApiMessageKeyType.CreditMemoTypeApi, creditMemoTypeID.ToString(), "fenmero/v1/creditmemotype/" + creditMemoTypeID.ToString());
+                 SendDeleteMessage(SeparationMode.ApiMessageKeyType.CreditMemoTypeID, creditMemoTypeID.ToString(), "fenmero/v1/creditmemotype/" + creditMemoTypeID.ToString());
              }
 
              return true;

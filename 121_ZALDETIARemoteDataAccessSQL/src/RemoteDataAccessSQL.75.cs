@@ -371,11 +371,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
 					// Pricing modifiers are always loaded, whatever lineItemTablesInUse says. The
 					// integer key is passed only once that table's deferred conversion has
 					// completed; until then null makes the loader use the LineItemID.
-					lineItem.PricingModifiers = LoadLineItemPriceMods(lineItem.LineItemID, pplusConn, HasDeferredConversionCompleted(DeferredConversion.LineItemPricingMods) ? lineItemIDInt : null);
+					lineItem.PricingModifiers = LoadLineItemPriceMods(lineItem.LineItemID, pplusConn, HasDeferredConversionCompleted(DeferredConversion.LineItemPriceMods) ? lineItemIDInt : null);
 					lineItem.DiscountCodes = ((lineItemTablesInUse & LineItemTables.LineItemDiscountCodes) == 0) ? new DiscountCodeList() : LoadLineItemDiscountCodes(lineItem.LineItemID, pplusConn);
 					lineItem.PricingModifiersCustomer = ((lineItemTablesInUse & LineItemTables.LineItemCustomerPriceMods) == 0)
 						? new clsNameValueVisibleList()
-						: LoadLineItemCustomerPriceMods(lineItem.LineItemID, pplusConn, HasDeferredConversionCompleted(DeferredConversion.LineItemCustomerPricingMods) ? lineItemIDInt : null);
+						: LoadLineItemCustomerPriceMods(lineItem.LineItemID, pplusConn, HasDeferredConversionCompleted(DeferredConversion.LineItemCustomerPriceMods) ? lineItemIDInt : null);
 					// Without accessory management both accessory lists are set empty here;
 					// otherwise the loader fills them on the line item itself.
 					if ((lineItemTablesInUse & LineItemTables.LineItemAccessoryManagement) == 0)

@@ -30,9 +30,9 @@ namespace ZALDETIA.RemoteDataAccessSQL
         public override List<int> GetBrandsAllowed(ZALDETIA.CommonLibrary.Brands.BrandFilterType BrandFilter,
                                                  Guid UserID, Guid? ClientID, bool ActiveBrandsOnly)
         {
-            // NoFilter means no brand restriction applies. Null is returned without opening a
+            // None means no brand restriction applies. Null is returned without opening a
             // connection, and callers treat null as "all brands allowed".
-            if (BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.NoFilter)
+            if (BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.None)
                 return null;
 
             return m_oRetry.ExecuteWithRetry(conn => GetBrandsAllowed(BrandFilter, UserID, ClientID, ActiveBrandsOnly, conn));
@@ -50,7 +50,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         private List<int> GetBrandsAllowed(ZALDETIA.CommonLibrary.Brands.BrandFilterType BrandFilter,
                                                  Guid UserID, Guid? ClientID, bool ActiveBrandsOnly, SqlConnection Conn)
         {
-            if (BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.NoFilter)
+            if (BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.None)
                 return null;
 
             // An empty user ID turns off user-based filtering. Likewise, a null or empty client ID
@@ -64,11 +64,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 ((!ClientID.HasValue) && (bSecurityChecking)))
             {
 
-                // The client setup is used for ClientSetup, or for Both when no user is known. If
+                // The client setup is used for ClientSetup, or for UserAndClient when no user is known. If
                 // ClientID is null but a user is known, the client mapping is looked up through
                 // the user.
                 if (BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.ClientSetup ||
-                    (BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.Both && (!bSecurityChecking)))
+                    (BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.UserAndClient && (!bSecurityChecking)))
                     return (ClientID.HasValue) ? GetClientsToBrands(clientIDNotNull, null, ActiveBrandsOnly, Conn) :
                         GetClientsToBrands(null, UserID, ActiveBrandsOnly, Conn);
 
@@ -77,15 +77,15 @@ namespace ZALDETIA.RemoteDataAccessSQL
             // User filter
             if (bSecurityChecking)
             {
-                // The user setup is used for UserSetup, or for Both when no client is given.
+                // The user setup is used for UserSetup, or for UserAndClient when no client is given.
                 if (BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.UserSetup ||
-                    (BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.Both && (!bClientChecking)))
+                    (BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.UserAndClient && (!bClientChecking)))
                     return GetUsersToBrands(UserID, ActiveBrandsOnly, Conn);
             }
 
 
             // Combined user and client filter
-            if (BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.Both)
+            if (BrandFilter == ZALDETIA.CommonLibrary.Brands.BrandFilterType.UserAndClient)
             {
                 // The lock serialises the combined lookup across callers of this instance.
                 lock (m_oLockObject)

@@ -593,7 +593,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
                     // This is called inside the retried transaction, so a retry after this point
                     // can send the same message again.
-                    SendUpdateMessage(SeparationMode.ApiMessageKeyType.promotion, promotion.ID.ToString(), "fenmero/v1/promotion", promotionJson, "POST");
+                    SendUpdateMessage(SeparationMode.ApiMessageKeyType.PromotionID, promotion.ID.ToString(), "fenmero/v1/promotion", promotionJson, "POST");
                 }
 
                 return true;

@@ -220,7 +220,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             // only when discount and charge syncing is turned on.
             if (AppConfig != null && AppConfig.DataSyncConfiguration.SyncDiscountsAndChargesDataToERP)
             {
-                SendDeleteMessage(CommonLibrary.SeparationMode.ApiMessageKeyType.CreditMemo, ID.ToString(), "fenmero/v1/creditmemo/" + ID.ToString());
+                SendDeleteMessage(CommonLibrary.SeparationMode.ApiMessageKeyType.CreditMemoID, ID.ToString(), "fenmero/v1/creditmemo/" + ID.ToString());
             }
         }
 

@@ -223,7 +223,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         cmd.Parameters["@EmailGroup"].Value = oTask.EmailGroup;
 
                         cmd.Parameters.Add("@ApptType", SqlDbType.Int);
-                        if (oTask.Type == TaskTypes.Appointment)
+                        if (oTask.Type == TaskTypes.ScheduleAppointment)
                         {
                             cmd.Parameters["@ApptType"].Value = oTask.AppointmentType;
                         }

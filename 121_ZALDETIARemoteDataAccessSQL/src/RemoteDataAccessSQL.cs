@@ -164,7 +164,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
             // The group's GroupID serves as the queue key. Messages for one group therefore share
             // a key, and the application-rights messages below are keyed the same way.
-            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.Group, groupToUpdate.GroupID.ToString(), "fenmero/v1/group", sBodyData, "POST");
+            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.GroupID, groupToUpdate.GroupID.ToString(), "fenmero/v1/group", sBodyData, "POST");
         }
 
         public void SendGroupToApplicationUpdate(Guid groupID, List<Guid> appsToAdd, List<Guid> appsToRemove)
@@ -231,7 +231,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 userID = rep.UserID
             }, new Newtonsoft.Json.JsonSerializerSettings() { Formatting = Newtonsoft.Json.Formatting.Indented });
 
-            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.SalesRep, rep.SalesRepID.ToString(), "fenmero/v1/salesrep", sBodyData, "POST");
+            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.SalesRepID, rep.SalesRepID.ToString(), "fenmero/v1/salesrep", sBodyData, "POST");
         }
 
         public void SendShippingZoneUpdate(ZALDETIA.CommonLibrary.Scheduling.ShippingZone zone)
@@ -244,7 +244,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 notes = zone.Notes
             }, new Newtonsoft.Json.JsonSerializerSettings() { Formatting = Newtonsoft.Json.Formatting.Indented });
 
-            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.ShippingZone, zone.ShippingZoneID.ToString(), "fenmero/v1/shippingzone", sBodyData, "POST");
+            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.ShippingZoneID, zone.ShippingZoneID.ToString(), "fenmero/v1/shippingzone", sBodyData, "POST");
         }
 
         public void SendShippingMethodUpdate(ZALDETIA.CommonLibrary.Scheduling.ShippingMethod method)
@@ -265,7 +265,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 visibleToConsumer = Convert.ToInt16(method.VisibleToConsumer)
             }, new Newtonsoft.Json.JsonSerializerSettings() { Formatting = Newtonsoft.Json.Formatting.Indented });
 
-            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.ShippingMethod, method.ShippingMethodID.ToString(), "fenmero/v1/shippingmethod", sBodyData, "POST");
+            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.ShippingMethodID, method.ShippingMethodID.ToString(), "fenmero/v1/shippingmethod", sBodyData, "POST");
         }
 
         public void SendClientsToPayTermsUpdate(Guid clientID, ZALDETIA.CommonLibrary.NameValue.NameGUIDList alData, List<Guid> lPayTermsToRemove)
@@ -368,7 +368,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 notUsed = 0
             }, new Newtonsoft.Json.JsonSerializerSettings() { Formatting = Newtonsoft.Json.Formatting.Indented });
 
-            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.BusinessSegment, segment.ID.ToString(), "fenmero/v1/businesssegment", sBodyData, "POST");
+            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.BusinessSegmentID, segment.ID.ToString(), "fenmero/v1/businesssegment", sBodyData, "POST");
         }
 
         public void SendOrderTypeUpdate(ZALDETIA.CommonLibrary.OrderType order)
@@ -382,14 +382,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 securitySetting = order.SecuritySetting
             }, new Newtonsoft.Json.JsonSerializerSettings() { Formatting = Newtonsoft.Json.Formatting.Indented });
 
-            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.OrderType, order.ID.ToString(), "fenmero/v1/ordertype", sBodyData, "POST");
+            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.OrderTypeID, order.ID.ToString(), "fenmero/v1/ordertype", sBodyData, "POST");
         }
 
         public void SendUserDelete(Guid userID)
         {
             // The user ID is appended to the path here, rather than passed as a query string as
             // the relationship deletes are.
-            SendDeleteMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.User, userID.ToString(), "fenmero/v1/user/" + userID.ToString());
+            SendDeleteMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.UserID, userID.ToString(), "fenmero/v1/user/" + userID.ToString());
         }
 
         public void SendUserToAppUpdate(Guid userID, List<Guid> appsToAdd, List<Guid> appsToRemove)
@@ -508,7 +508,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
             // The queue key is read from the "UserID" column, while the body reads "userid".
             // DataRow column lookup ignores case, so both refer to the same column.
-            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.User, user["UserID"].ToString(), "fenmero/v1/user", sBodyData, "POST");
+            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.UserID, user["UserID"].ToString(), "fenmero/v1/user", sBodyData, "POST");
         }
 
         public void SendUserUpdateFromDatabase(Guid userId)
@@ -621,7 +621,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
             // This runs after ExecuteWithRetry returns, so the queued body is whatever the last
             // successful pass of the delegate produced.
-            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.User, userId.ToString(), "fenmero/v1/user", sBodyData, "POST");
+            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.UserID, userId.ToString(), "fenmero/v1/user", sBodyData, "POST");
         }
 
         public void SendSalesTerritoryUpdate(ZALDETIA.CommonLibrary.SalesTerritory territory)
@@ -632,7 +632,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 Name = territory.Name
             }, new Newtonsoft.Json.JsonSerializerSettings() { Formatting = Newtonsoft.Json.Formatting.Indented });
 
-            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.SalesTerritory, territory.ID.ToString(), "fenmero/v1/salesterritory", sBodyData, "POST");
+            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.SalesTerritoryID, territory.ID.ToString(), "fenmero/v1/salesterritory", sBodyData, "POST");
         }
 
         public void SendPayTermsUpdate(ZALDETIA.CommonLibrary.PayTerms payTerm)
@@ -650,7 +650,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 Terms = payTerm.Terms
             }, new Newtonsoft.Json.JsonSerializerSettings() { Formatting = Newtonsoft.Json.Formatting.Indented });
 
-            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.PayTerms, payTerm.PayTermsID.ToString(), "fenmero/v1/payterm", sBodyData, "POST");
+            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.PayTermID, payTerm.PayTermsID.ToString(), "fenmero/v1/payterm", sBodyData, "POST");
         }
 
         public void SendShippingBranchUpdate(ZALDETIA.CommonLibrary.ShippingBranch branch)
@@ -673,7 +673,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 ParentBranchID = branch.ParentBranchID
             }, new Newtonsoft.Json.JsonSerializerSettings() { Formatting = Newtonsoft.Json.Formatting.Indented });
 
-            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.ShippingBranch, branch.ShippingBranchID.ToString(), "fenmero/v1/shippingbranch", sBodyData, "POST");
+            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.ShippingBranchID, branch.ShippingBranchID.ToString(), "fenmero/v1/shippingbranch", sBodyData, "POST");
         }
        
         public void SendClientContactsUpdate(WeltaRia.WebCommon.ClientContactList contacts, bool forClient, Guid clientID)
@@ -695,7 +695,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 }, new Newtonsoft.Json.JsonSerializerSettings() { Formatting = Newtonsoft.Json.Formatting.Indented });
 
                 // Each contact is keyed by its own ClientContactID.
-                SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.ClientContact, contact.ClientContactID.ToString(), "fenmero/v1/clientcontact", sBodyData, "POST");
+                SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.ClientContactID, contact.ClientContactID.ToString(), "fenmero/v1/clientcontact", sBodyData, "POST");
 
                 // The link to the client is queued only after the contact itself, so the contact
                 // is ahead of any link that points to it. When forClient is false, clientID is
@@ -710,7 +710,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                     // The link message is keyed with Guid.Empty rather than the contact or client
                     // ID. Every client-to-contact link therefore shares one key value in the
                     // queue.
-                    SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.ClientContact, Guid.Empty.ToString(), "fenmero/v1/clienttoclientcontact", sBodyData, "POST");
+                    SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.ClientContactID, Guid.Empty.ToString(), "fenmero/v1/clienttoclientcontact", sBodyData, "POST");
                 }
             }
         }

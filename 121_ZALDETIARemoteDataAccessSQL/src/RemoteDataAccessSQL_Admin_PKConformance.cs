@@ -27,10 +27,10 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         case CommonLibrary.PKConformanceRules.AvailableRuleContexts.PKDatabase:
                             cmd.Parameters.AddWithValue("@ForPKDatabase", true);
                             break;
-                        case CommonLibrary.PKConformanceRules.AvailableRuleContexts.PKTests:
+                        case CommonLibrary.PKConformanceRules.AvailableRuleContexts.PKTest:
                             cmd.Parameters.AddWithValue("@ForPKTests", true);
                             break;
-                        case CommonLibrary.PKConformanceRules.AvailableRuleContexts.UnitTests:
+                        case CommonLibrary.PKConformanceRules.AvailableRuleContexts.UnitTest:
                             cmd.Parameters.AddWithValue("@ForUnitTests", true);
                             break;
                     }

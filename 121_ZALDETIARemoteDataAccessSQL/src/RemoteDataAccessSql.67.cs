@@ -127,7 +127,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 Formatting = Newtonsoft.Json.Formatting.Indented
             });
 
-            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.QuoteId, quoteID.ToString(), "webmp/salesorder/restore", sContent, "POST");
+            SendUpdateMessage(ZALDETIA.CommonLibrary.SeparationMode.ApiMessageKeyType.QuoteID, quoteID.ToString(), "webmp/salesorder/restore", sContent, "POST");
         }
 
         private void AddArchiveTableHasDataVariable(StringBuilder oSB, string sIndent, string sTableName, string sArchiveDatabaseWithLinkedServer)

@@ -45,7 +45,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 					promotion.Deleted
 				};
 				string json = JsonConvert.SerializeObject(promotionData, new JsonSerializerSettings { Formatting = Newtonsoft.Json.Formatting.Indented });
-				SendUpdateMessage(CommonLibrary.SeparationMode.ApiMessageKeyType.promotion, promotion.ID.ToString(), "fenmero/v1/promotion", json);
+				SendUpdateMessage(CommonLibrary.SeparationMode.ApiMessageKeyType.PromotionID, promotion.ID.ToString(), "fenmero/v1/promotion", json);
 			}
 			return true;
 		}

@@ -39,7 +39,7 @@ namespace ZALDETIA.AutoloaderLib
                 bool bReturn = false;
                 if (oConnection == null || oTransaction == null)
                     return false;
-                DataProviderType providerType = DataProviderType.Access;
+                DataProviderType providerType = DataProviderType.OleDb;
                 providerType = DBFactory.GetDataProviderType(DatabaseLocation);
                 // The version is the last '_'-separated piece of the name that parses as an
                 // integer, with its extension dropped. For example, "Rows_3_12.xml" splits into
@@ -181,7 +181,7 @@ namespace ZALDETIA.AutoloaderLib
                 bool bReturn = false;
                 if (oConnection == null || oTransaction == null)
                     return false;
-                DataProviderType providerType = DataProviderType.Access;
+                DataProviderType providerType = DataProviderType.OleDb;
                 providerType = DBFactory.GetDataProviderType(databaseLocation);
                 if (VerifyFile(rootDirectory + databaseLocation, false))
                 {

@@ -16,8 +16,6 @@ namespace ZALDETIA.AutoloaderLib
         OleDb,
         SQLite,
         SQLCE,
-        SQLServer,
-        Access = OleDb,
-        SqlCE4 = SQLCE
+        SQLServer
     }
 }

@@ -2068,7 +2068,7 @@ namespace WeltaRia.DECGraphic
         {
             foreach (QuestionInformation subQuestion in this.AllSections[0].EnumerateQuestions())
             {
-                if (subQuestion.IsUnanswered() || subQuestion.StopType == StopTypeEnum.Hard)
+                if (subQuestion.IsUnanswered() || subQuestion.StopType == StopTypeEnum.HardStop)
                 {
                     return false;
                 }
@@ -2448,7 +2448,7 @@ namespace WeltaRia.DECGraphic
         private bool StopAtQuestionForAutoAdvance(QuestionInformation QuestionInfo)
         {
             if ((QuestionInfo.IsUnanswered() && QuestionClassIsNotDimensionAndEditMode(QuestionInfo))
-                || QuestionInfo.StopType == StopTypeEnum.Hard && QuestionInfo.QuestionClass == QuestionClass.ProductSelectionLayoutSelection)
+                || QuestionInfo.StopType == StopTypeEnum.HardStop && QuestionInfo.QuestionClass == QuestionClass.ProductSelectionLayoutSelection)
                 return true;
             else
                 return false;

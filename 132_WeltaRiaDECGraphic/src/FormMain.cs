@@ -232,8 +232,8 @@ namespace WeltaRia.DECGraphic
             if (m_oConfigApp.AppConfig.UseSharedAppFolderForTerminalServices &&
                 TerminalServer.IsTerminalSession() &&
                 ((m_oConfigApp.AppConfig.SharedDatabasesForTerminalServices &
-                SharedDatabasesForTerminalServices.PKDatabase) ==
-                SharedDatabasesForTerminalServices.PKDatabase))
+                SharedDatabasesForTerminalServices.PK) ==
+                SharedDatabasesForTerminalServices.PK))
             {
                 string sBaseDirectory = TerminalServer.GetTrueBaseDirectory();
             }
@@ -2894,7 +2894,7 @@ namespace WeltaRia.DECGraphic
                     {
                         AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(
                             m_oDECConfiguration.ConfigurationSessionPerformanceInfo.FinalProductSelectionAnswerTime, DateTime.Now,
-                            TimedInfoOperation.DECShowFormTime,
+                            TimedInfoOperation.FinalProductSelectionAnswerToDEC,
 							true, ConfiguratorTypes.Standard,
                             string.Empty, this.m_oConfigApp.ConfiguratorSessionID, 
 							false, m_oDECConfiguration.WindowGroup.DataAccess.CurrentBrandID);
@@ -2905,7 +2905,7 @@ namespace WeltaRia.DECGraphic
                     {
                         AddPerformanceDataStatic.AddPerformanceDataObject.InsertConfiguratorPerformanceRecordTimed(
                             m_oDECConfiguration.ConfigurationSessionPerformanceInfo.ConfiguratorLaunchedTime, DateTime.Now,
-                            TimedInfoOperation.DECEditModeShowFormTime,
+                            TimedInfoOperation.ConfiguratorLaunchEdit,
 							true, ConfiguratorTypes.Standard,
                             string.Empty, this.m_oConfigApp.ConfiguratorSessionID, 
 							false, m_oDECConfiguration.WindowGroup.DataAccess.CurrentBrandID);

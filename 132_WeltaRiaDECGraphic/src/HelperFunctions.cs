@@ -100,7 +100,7 @@ namespace WeltaRia.DECGraphic
 
         public void SetBackgroundColor(System.Windows.Forms.ListViewItem lvi, StopTypeEnum StopType)
         {
-            if (StopType == StopTypeEnum.Hard) lvi.ImageIndex = 1;
+            if (StopType == StopTypeEnum.HardStop) lvi.ImageIndex = 1;
             else if (StopType == StopTypeEnum.SoftAlert) lvi.ImageIndex = 0;
         }
 
@@ -116,7 +116,7 @@ namespace WeltaRia.DECGraphic
                 case StopTypeEnum.SoftAlert:
                     imageIndex = 1;
                     break;
-                case StopTypeEnum.Hard:
+                case StopTypeEnum.HardStop:
                     imageIndex = 2;
                     break;
                 default:

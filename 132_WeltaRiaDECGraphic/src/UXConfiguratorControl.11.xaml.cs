@@ -673,10 +673,10 @@ namespace WeltaRia.DECGraphic
                 case StopTypeEnum.SoftStop:
                     icon = LegendIcons.SoftStop;
                     break;
-                case StopTypeEnum.CannotOrder:
+                case StopTypeEnum.DontAllowOrder:
                     icon = LegendIcons.CannotOrder;
                     break;
-                case StopTypeEnum.CannotCertify:
+                case StopTypeEnum.DontAllowCertify:
                     icon = LegendIcons.CannotCertify;
                     break;
                 default:

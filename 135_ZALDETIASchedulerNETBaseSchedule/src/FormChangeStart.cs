@@ -125,7 +125,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             // If Work Order View was clicked, set the Gantt WO_ID
             ZALDETIA.View.IViewTag tag = (ZALDETIA.View.IViewTag)alViewItems[0];
             // A work order tag disables the option combo. StartDateOption then falls back to
-            // WorkOrderView, the chart is not built, and OK checks plan ship dates per work order
+            // CurrentSchedule, the chart is not built, and OK checks plan ship dates per work order
             // instead.
             if (tag is ZALDETIA.View.WorkOrderViewTag)
             {
@@ -256,13 +256,13 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 switch (iOpt)
                 {
                     case 1:             // iOpt = 1 --> 0
-                        chgStartDateEnum = SchedulerChangeStartDateOption.WorkOrderView;
+                        chgStartDateEnum = SchedulerChangeStartDateOption.CurrentSchedule;
                         break;
                     case 2:             // iOpt = 2 --> 1
-                        chgStartDateEnum = SchedulerChangeStartDateOption.ActiveApMsAndDescendants;
+                        chgStartDateEnum = SchedulerChangeStartDateOption.CurrentScheduleAndChildSchedules;
                         break;
                     case 3:             // iOpt = 3 --> 2
-                        chgStartDateEnum = SchedulerChangeStartDateOption.ActiveApMsInWorkOrder;
+                        chgStartDateEnum = SchedulerChangeStartDateOption.AllAssembliesInWorkOrder;
                         break;
                 }
                 htStartEnums.Add(m_sStartReadable[iOpt], chgStartDateEnum);
@@ -296,7 +296,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
         /// <summary>
         /// Maps the displayed label back to its enum through htStartEnums. A disabled combo means
-        /// work order tag view, which defaults to WorkOrderView.
+        /// work order tag view, which defaults to CurrentSchedule.
         /// </summary>
         public SchedulerChangeStartDateOption StartDateOption
         {
@@ -305,7 +305,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                 if (cbxStartDateOption.Enabled)
                     return (SchedulerChangeStartDateOption)htStartEnums[cbxStartDateOption.SelectedItem];
                 else   //default
-                    return SchedulerChangeStartDateOption.WorkOrderView;
+                    return SchedulerChangeStartDateOption.CurrentSchedule;
             }
         }
 
@@ -388,11 +388,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     alScheds.Add(m_oCurrentMasterSchedule.ScheduleID);
                 }
 
-                if (StartDateOption == SchedulerChangeStartDateOption.WorkOrderView)
+                if (StartDateOption == SchedulerChangeStartDateOption.CurrentSchedule)
                 {
                     InitWorkOrderCalendar(wo, m_oTrackDataAccess.GetAssemblyStartDateDetails(alAssmSeqIDs, alScheds));
                 }
-                else if (StartDateOption == SchedulerChangeStartDateOption.ActiveApMsAndDescendants)
+                else if (StartDateOption == SchedulerChangeStartDateOption.CurrentScheduleAndChildSchedules)
                 {
                     MasterScheduleList _scheds = m_oBaseDataAccess.GetRelatedSchedulesCount(m_oCurrentMasterSchedule.ScheduleID, this.m_clsAppObject.User.UserID.ToString());
                     m_oChildAssemblies = m_oBaseDataAccess.GetAssemblySequenceForRelatedSchedule(AssemblyStatus.Active, _scheds, alViewItems);
@@ -616,7 +616,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
             if (cbxStartDateOption.Enabled) //only active status can do this
             {
-                if (StartDateOption == SchedulerChangeStartDateOption.WorkOrderView)
+                if (StartDateOption == SchedulerChangeStartDateOption.CurrentSchedule)
                 {
 
                     if (this.m_bEnableChangeStartWarning)
@@ -660,7 +660,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     }
 
                 }
-                else if (StartDateOption == SchedulerChangeStartDateOption.ActiveApMsAndDescendants)
+                else if (StartDateOption == SchedulerChangeStartDateOption.CurrentScheduleAndChildSchedules)
                 {
 
                     if (this.m_bEnableChangeStartWarning)

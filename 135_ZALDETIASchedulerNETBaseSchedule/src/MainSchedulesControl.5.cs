@@ -207,7 +207,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 					// current start.
 					int DaysChanged = dlg.DaysChanged;
 
-					if (dlg.StartDateOption == SchedulerChangeStartDateOption.Independent) //ChildAssemblies
+					if (dlg.StartDateOption == SchedulerChangeStartDateOption.CurrentScheduleAndChildSchedules) //ChildAssemblies
 					{
 						AssemblySequencesList ChildAssemblies = dlg.ChildAssemblies;
 						DateTime currentStartDateToMove = DateTime.Now;
@@ -230,7 +230,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 								currentStartDateToMove.AddDays(DaysChanged), shiftId);
 						}
 					}
-					else if (dlg.StartDateOption == SchedulerChangeStartDateOption.WorkOrder)
+					else if (dlg.StartDateOption == SchedulerChangeStartDateOption.AllAssembliesInWorkOrder)
 					{
 						foreach (string index in indexIDs)
 						{

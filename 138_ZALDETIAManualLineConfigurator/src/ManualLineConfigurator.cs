@@ -1496,7 +1496,7 @@ namespace ZALDETIA.ManualLineConfigurator
         /// <returns></returns>
         public TranslatorReturnCodes TranslateLineItemDescription(ref string paramsSerialization)
         {
-            return TranslatorReturnCodes.NoError;
+            return TranslatorReturnCodes.Success;
         }
 
         public bool UpdateLineItem(ref string olim, bool UpdatePrice)

@@ -155,7 +155,7 @@ namespace ZALDETIA.ManualLineConfigurator
             //update the Line Item Master
             _lineItemMaster.Description = CurrentLine.Description;
             _lineItemMaster.Quantity = quantity;
-            _lineItemMaster.StopType = StopTypeEnum.estNoStop;
+            _lineItemMaster.StopType = StopTypeEnum.None;
             _lineItemMaster.CallConfiguratorOnQtyChange = false;
 
             //Update the line item

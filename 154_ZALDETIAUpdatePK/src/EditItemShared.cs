@@ -1436,7 +1436,7 @@ namespace ZALDETIA.UpdatePK
             if (service == DialogResult.OK)
             {
                 int nClientLicenseId = 0;
-                if (m_oAppObject.User.UserContext == UserContexts.Dealer)
+                if (m_oAppObject.User.UserContext == UserContexts.DCP)
                 {
                     nClientLicenseId = m_oAppObject.DataAccess.GetLicenseIDForClient(quote.ClientID, Convert.ToString(LicensedModules.UpdatePk));
                 }

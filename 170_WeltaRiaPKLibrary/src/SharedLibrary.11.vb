@@ -106,12 +106,12 @@ Partial Public Class SharedLibrary
             ' that differ only below that step then compare as equal heights in the tests
             ' below.
             Dim TestPoint As PointD = _
-                New PointD(MathHelpers.Round(SourcePoint.X, 0.001, GeneralMath.RoundDirection.Closest), _
-                           MathHelpers.Round(SourcePoint.Y, 0.001, GeneralMath.RoundDirection.Closest))
+                New PointD(MathHelpers.Round(SourcePoint.X, 0.001, GeneralMath.RoundDirection.Nearest), _
+                           MathHelpers.Round(SourcePoint.Y, 0.001, GeneralMath.RoundDirection.Nearest))
             Dim RoundedOuterPoints As New List(Of PointD)
             For Each SourceOuterPoint As PointD In OuterPoints
-                RoundedOuterPoints.Add(New PointD(MathHelpers.Round(SourceOuterPoint.X, 0.001, GeneralMath.RoundDirection.Closest), _
-                         MathHelpers.Round(SourceOuterPoint.Y, 0.001, GeneralMath.RoundDirection.Closest)))
+                RoundedOuterPoints.Add(New PointD(MathHelpers.Round(SourceOuterPoint.X, 0.001, GeneralMath.RoundDirection.Nearest), _
+                         MathHelpers.Round(SourceOuterPoint.Y, 0.001, GeneralMath.RoundDirection.Nearest)))
             Next
 
             ' Only consecutive pairs are tested. The edge from the last point back to the
@@ -192,7 +192,7 @@ Partial Public Class SharedLibrary
         ''' <remarks></remarks>
         Public Shared Function RoundToFraction(ByVal Value As Single, _
                                                ByVal Tolerance As Single) As Single
-            Dim RoundedFracValue As Single = GeneralMath.Round(Value, Tolerance, GeneralMath.RoundDirection.Closest)
+            Dim RoundedFracValue As Single = GeneralMath.Round(Value, Tolerance, GeneralMath.RoundDirection.Nearest)
             ' InvariantCulture keeps the separator a "." in every locale. Under a culture that
             ' prints a comma, the search below would find nothing.
             Dim StrTol As String = Tolerance.ToString(Globalization.CultureInfo.InvariantCulture)

@@ -71,7 +71,7 @@ namespace ZALDETIA.CenterpointUI
                 {
                     //See if there already are any manufacturer service line items as we do not want more than one
                     if (loopLI.ConfiguratorType == ConfiguratorTypes.SERVICE_CONFIG &&
-                        loopLI.UserContext == UserContexts.Manufacturer)
+                        loopLI.UserContext == UserContexts.MCP)
                     {
                         showButton = false;
                         break;
@@ -247,7 +247,7 @@ namespace ZALDETIA.CenterpointUI
                 //add a new line item at the top for the service description
                 clsLineItem newLI = new clsLineItem();
                 newLI.ConfiguratorType = ConfiguratorTypes.SERVICE_CONFIG;
-                newLI.UserContext = UserContexts.Manufacturer;
+                newLI.UserContext = UserContexts.MCP;
                 newLI.Description = builtSD;
                 newLI.Number = m_oQuote.NextLineItemNumber;
                 newLI.Quantity = m_oLIM.Quantity;

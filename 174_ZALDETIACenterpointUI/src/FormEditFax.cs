@@ -913,7 +913,7 @@ namespace ZALDETIA.CenterpointUI
                 // If no mail window was created, the dialog stays open so the user can retry.
                 if (MailWindowCreatedForUser)
                 {
-                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.EmailReportMicrosoftOutlook, true, ConfiguratorTypes.CenterPoint, 1, false, null, m_sReportID);
+                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportEmailed, true, ConfiguratorTypes.CenterPoint, 1, false, null, m_sReportID);
                     DialogResult = DialogResult.OK;
                 }
                 else { return; }
@@ -966,11 +966,11 @@ namespace ZALDETIA.CenterpointUI
                             {
                                 if (this.radioEmail.Checked == true)
                                 {
-                                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.EmailReportMicrosoftOutlook, true, ConfiguratorTypes.CenterPoint, 1, false, null, reportInfo.ReportID);
+                                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportEmailed, true, ConfiguratorTypes.CenterPoint, 1, false, null, reportInfo.ReportID);
                                 }
                                 else
                                 {
-                                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.FaxReport, true, ConfiguratorTypes.CenterPoint, 1, false, null, reportInfo.ReportID);
+                                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportFaxed, true, ConfiguratorTypes.CenterPoint, 1, false, null, reportInfo.ReportID);
                                 }
                             }
                         }
@@ -988,11 +988,11 @@ namespace ZALDETIA.CenterpointUI
                             //insert performance records
                             if (this.radioEmail.Checked == true)
                             {
-                                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.EmailReportMicrosoftOutlook, true, ConfiguratorTypes.CenterPoint, 1, false, null, m_sReportID);
+                                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportEmailed, true, ConfiguratorTypes.CenterPoint, 1, false, null, m_sReportID);
                             }
                             else
                             {
-                                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.FaxReport, true, ConfiguratorTypes.CenterPoint, 1, false, null, m_sReportID);
+                                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportFaxed, true, ConfiguratorTypes.CenterPoint, 1, false, null, m_sReportID);
                             }
 
                             //done we are closing the form

@@ -101,16 +101,16 @@ namespace ZALDETIA.CenterpointUI
                     {
                         this.AddPrintHistoryEntry(Quote, ReportName);
                         
-                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.PrintReport, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportID);
-                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.PrintPages, true, ConfiguratorTypes.CenterpointReports, PageCount, false, null, ReportID);
+                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportPrinted, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportID);
+                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportPagesPrinted, true, ConfiguratorTypes.CenterpointReports, PageCount, false, null, ReportID);
                     }
                     if (ReportExported)
                     {
-                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.ExportReport, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportID);
+                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportExported, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportID);
                     }
                     if (ReportViewed)
                     {
-                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.ViewReport, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportID);
+                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportViewed, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportID);
                     }
                 }
 
@@ -120,7 +120,7 @@ namespace ZALDETIA.CenterpointUI
                     // nothing was actually printed or exported, and even for fax.
                     foreach (string ReportOption in GetReportOptionsEnabledAndTrue(AvailableReportOptions.ReportOptionsXml))
                     {
-                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.PrintOrExportWithReportOption, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportOption);
+                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportOptionSelected, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportOption);
                     }
                 }
 
@@ -162,16 +162,16 @@ namespace ZALDETIA.CenterpointUI
                             this.AddPrintHistoryEntry(Quote, ReportName);
                         }
 
-                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.PrintReport, true, ConfiguratorTypes.CenterpointReports, Quotes.Count, false, null, ReportID);
-                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.PrintPages, true, ConfiguratorTypes.CenterpointReports, PageCount, false, null, ReportID);
+                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportPrinted, true, ConfiguratorTypes.CenterpointReports, Quotes.Count, false, null, ReportID);
+                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportPagesPrinted, true, ConfiguratorTypes.CenterpointReports, PageCount, false, null, ReportID);
                     }
                     if (ReportExported)
                     {
-                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.ExportReport, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportID);
+                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportExported, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportID);
                     }
                     if (ReportViewed)
                     {
-                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.ViewReport, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportID);
+                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportViewed, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportID);
                     }
                 }
 
@@ -179,7 +179,7 @@ namespace ZALDETIA.CenterpointUI
                 {
                     foreach (string ReportOption in GetReportOptionsEnabledAndTrue(AvailableReportOptions.ReportOptionsXml))
                     {
-                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.PrintOrExportWithReportOption, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportOption);
+                        AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportOptionSelected, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportOption);
                     }
                 }
                 
@@ -372,16 +372,16 @@ namespace ZALDETIA.CenterpointUI
             {
                 this.AddPrintHistoryEntry(oQuote, ReportName);
                 
-                AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.PrintReport, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportID);
-                AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.PrintPages, true, ConfiguratorTypes.CenterpointReports, PageCount, false, null, ReportID);
+                AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportPrinted, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportID);
+                AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportPagesPrinted, true, ConfiguratorTypes.CenterpointReports, PageCount, false, null, ReportID);
             }
             if (ReportExported)
             {
-                AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.ExportReport, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportID);
+                AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportExported, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportID);
             }
             if (ReportViewed)
             {
-                AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.ViewReport, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportID);
+                AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportViewed, true, ConfiguratorTypes.CenterpointReports, 1, false, null, ReportID);
             }
         }
 

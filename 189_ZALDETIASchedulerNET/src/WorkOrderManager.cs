@@ -1049,7 +1049,7 @@ namespace ZALDETIA.SchedulerNET
 
 			// The single-order dialog appears only when the order's ship method uses tracking
 			// numbers in some form. Otherwise shipping counts as accepted.
-			if (oMethod.TrackingNumberType == ShippingInfoTypes.Optional ||
+			if (oMethod.TrackingNumberType == ShippingInfoTypes.Allow ||
 				oMethod.TrackingNumberType == ShippingInfoTypes.Required ||
 				oMethod.TrackingNumberType == ShippingInfoTypes.OptionallyRequired)
 			{

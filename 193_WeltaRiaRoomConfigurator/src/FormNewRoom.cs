@@ -325,7 +325,7 @@ namespace WeltaRia.RoomConfigurator
 			bool bContinueSave = true;
 
 			//if the highest stop setting is a hard stop we won't let them save the room
-			if(iMostStrictStop == ZALDETIA.CommonLibrary.StopTypeEnum.Hard)
+			if(iMostStrictStop == ZALDETIA.CommonLibrary.StopTypeEnum.HardStop)
 			{
 				MessageBox.Show( this, WeltaRia.RoomConfigurator.RoomConfiguratorResources.Strings.SunroomRoomHardStop, WeltaRia.RoomConfigurator.RoomConfiguratorResources.Strings.SunroomRoomQuestions, MessageBoxButtons.OK);
 				bContinueSave = false;

@@ -177,7 +177,7 @@ namespace WeltaRia
 
                 // Hard is treated as the top of the scale, so scanning further cannot change the
                 // result.
-                if (eStopType == CommonLibrary.StopTypeEnum.Hard)
+                if (eStopType == CommonLibrary.StopTypeEnum.HardStop)
                     break;
             }
             return eStopType;

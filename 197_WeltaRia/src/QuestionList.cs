@@ -142,7 +142,7 @@ namespace WeltaRia
             {
                 eStopType = CommonFunctions.GetStricterStopType(eStopType, oQuestion.StopType);
 
-                if (eStopType == CommonLibrary.StopTypeEnum.Hard)
+                if (eStopType == CommonLibrary.StopTypeEnum.HardStop)
                     break;
             }
             return eStopType;

@@ -645,11 +645,11 @@ namespace WeltaRia
 			// main one.
 			if (table == TranslationTables.Discounts)
 			{
-				return TranslationTableDatabase.FENMERO;
+				return TranslationTableDatabase.CenterPoint;
 			}
 			else
 			{
-				return TranslationTableDatabase.Pk;
+				return TranslationTableDatabase.ParadigmPlus;
 			}
 		}
 

@@ -200,7 +200,7 @@ namespace ZALDETIA.AdministrativeUI
             grdRules.Cols[iIndex].Key = COLKEY_VERSION;
             // m_eType is still at its default here, since no type has been picked yet.
             // cboVersionType_SelectedIndexChanged rewrites this header once a type is chosen.
-            grdRules.Header.Cells[0, iIndex].Value = m_eType == VersionType.CatalogVersion ? AdministrativeUIresources.Strings.PKVersion : AdministrativeUIresources.Strings.ProductFilterVersion;
+            grdRules.Header.Cells[0, iIndex].Value = m_eType == VersionType.Catalog ? AdministrativeUIresources.Strings.PKVersion : AdministrativeUIresources.Strings.ProductFilterVersion;
             grdRules.Cols[iIndex].CellStyle.ValueType = typeof(string);
             grdRules.Cols[iIndex].Width = 130;
             grdRules.Cols[iIndex].MinWidth = 50;
@@ -266,13 +266,13 @@ namespace ZALDETIA.AdministrativeUI
             if (m_oAppObject.User.ValidateSecurity("ManageCatalogVersionFilteringRules"))
             {
                 bHasCatalogRight = true;
-                lstVersionType.Add(new NameID { ID = (int)VersionType.CatalogVersion, Name = AdministrativeUIresources.Strings.VersionType_Catalog });
+                lstVersionType.Add(new NameID { ID = (int)VersionType.Catalog, Name = AdministrativeUIresources.Strings.VersionType_Catalog });
             }
             {
                 if (m_oAppObject.User.ValidateSecurity("ManageProductFilterVersionFilteringRules") && appConfig.EnableProductFilterVersionFilteringRules)
                 {
                     bHasProductFilterRight = true;
-                    lstVersionType.Add(new NameID { ID = (int)VersionType.ProductFilterVersion, Name = AdministrativeUIresources.Strings.VersionType_ProductFilter });
+                    lstVersionType.Add(new NameID { ID = (int)VersionType.CentralizedProductFilterVersion, Name = AdministrativeUIresources.Strings.VersionType_ProductFilter });
                 }
             }
 
@@ -386,7 +386,7 @@ namespace ZALDETIA.AdministrativeUI
         {
             // Product filter rules need no released PK, so the PK checks below apply only to
             // catalog versions.
-            if (m_eType == VersionType.ProductFilterVersion)
+            if (m_eType == VersionType.CentralizedProductFilterVersion)
             {
                 ReloadRules(null);
                 // Edit and delete are enabled only when at least one rule row exists.
@@ -468,8 +468,8 @@ namespace ZALDETIA.AdministrativeUI
                 // which rule set to fetch.
                 m_eType = (VersionType)(cboVersionType.SelectedItem as NameID).ID;
                 // Index 1 must stay the version column built in BuildRuleGrid.
-                grdRules.Header.Cells[0, 1].Value = m_eType == VersionType.CatalogVersion ? AdministrativeUIresources.Strings.PKVersion : AdministrativeUIresources.Strings.ProductFilterVersion;
-                if (m_eType == VersionType.ProductFilterVersion)
+                grdRules.Header.Cells[0, 1].Value = m_eType == VersionType.Catalog ? AdministrativeUIresources.Strings.PKVersion : AdministrativeUIresources.Strings.ProductFilterVersion;
+                if (m_eType == VersionType.CentralizedProductFilterVersion)
                 {
                     // The PK status window and the enable checkbox apply only to catalog versions,
                     // so both are hidden for product filter rules.

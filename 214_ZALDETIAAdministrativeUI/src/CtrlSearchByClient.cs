@@ -340,7 +340,7 @@ namespace ZALDETIA.AdministrativeUI
             // allowed-version dictionary is rebuilt only on the filtering path.
             if (m_oRDASQL.CatalogVersionFilteringRulesEnabled)
             {
-                VersionFilterRuleList vfrlAllInformation = m_oRDASQL.GetBrandVersionFilteringRules(clientID, VersionType.Brand);
+                VersionFilterRuleList vfrlAllInformation = m_oRDASQL.GetBrandVersionFilteringRules(clientID, VersionType.Catalog);
                 m_dBrandIDsToAllowedVersions = new Dictionary<int, VersionFilterRuleList>();
                 foreach (VersionFilterRule rule in vfrlAllInformation)
                 {

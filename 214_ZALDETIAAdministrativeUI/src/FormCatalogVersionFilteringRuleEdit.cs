@@ -47,7 +47,7 @@ namespace ZALDETIA.AdministrativeUI
         /// <summary>
         /// This FormCatalogVersionFilteringRuleEdit is used by both PK and target version windows.
         /// </summary>
-        private VersionType m_eType = VersionType.PKMedia;
+        private VersionType m_eType = VersionType.Catalog;
 
         #region Construction
 
@@ -86,7 +86,7 @@ namespace ZALDETIA.AdministrativeUI
 
             this.Icon = Icon;
 
-            if (this.m_eType == VersionType.PKMedia)
+            if (this.m_eType == VersionType.Catalog)
             {
                 this.Text = AdministrativeUIresources.Strings.AddCatalogVersionFilterRule;
                 this.lblTargetVersion.Text = AdministrativeUIresources.Strings.TargetPKVersion;
@@ -129,7 +129,7 @@ namespace ZALDETIA.AdministrativeUI
         private void LoadVersions()
         {
             var iVersionNumbers = new System.Collections.Generic.List<int>();
-            if (this.m_eType == VersionType.PKMedia)
+            if (this.m_eType == VersionType.Catalog)
             {
                 // List all catalog versions that have not been archived or purged for this brand
                 iVersionNumbers = this.m_oAppObject.RemoteDataAccessSQL.GetVersionsByBrand(this.m_iBrandID, this.m_eType, false);
@@ -187,7 +187,7 @@ namespace ZALDETIA.AdministrativeUI
                     this.dtpEndDate.Value = Rule.EndDate;
                 }
 
-                this.Text = (this.m_eType == VersionType.PKMedia) ? AdministrativeUIresources.Strings.EditCatalogVersionFilterRule : AdministrativeUIresources.Strings.EditProductFilterVersionRule;
+                this.Text = (this.m_eType == VersionType.Catalog) ? AdministrativeUIresources.Strings.EditCatalogVersionFilterRule : AdministrativeUIresources.Strings.EditProductFilterVersionRule;
 
                 // Check to see if Brand Version exist in cboBrandVersion (not Archived or Purged)
                 if (!this.cboVersion.Items.Contains(Rule.BrandVersion))
@@ -228,7 +228,7 @@ namespace ZALDETIA.AdministrativeUI
             if (this.cboVersion.SelectedItem == null)
             {
                 MessageBox.Show(this,
-                    this.m_eType == VersionType.PKMedia ? AdministrativeUIresources.Strings.PKIsRequired : AdministrativeUIresources.Strings.TargetVersionIsRequired,
+                    this.m_eType == VersionType.Catalog ? AdministrativeUIresources.Strings.PKIsRequired : AdministrativeUIresources.Strings.TargetVersionIsRequired,
                     this.Text,
                     MessageBoxButtons.OK,
                     MessageBoxIcon.Error);

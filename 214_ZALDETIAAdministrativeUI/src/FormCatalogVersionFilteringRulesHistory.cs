@@ -75,10 +75,10 @@ namespace ZALDETIA.AdministrativeUI
         {
             NameIDList oVersionTypeCollection = new NameIDList();
             if (m_oAppObject.User.ValidateSecurity("ManageCatalogVersionFilteringRules") && (m_oAppObject.RemoteDataAccessSQL.CatalogVersionFilteringRulesEnabled))
-                oVersionTypeCollection.Add(new NameID() { ID = (int)VersionType.CatalogVersion, Name = AdministrativeUIresources.Strings.VersionType_Catalog });
+                oVersionTypeCollection.Add(new NameID() { ID = (int)VersionType.Catalog, Name = AdministrativeUIresources.Strings.VersionType_Catalog });
 
             if (m_oAppObject.User.ValidateSecurity("ManageProductFilterVersionFilteringRules") && m_oAppObject.AppConfig.EnableProductFilterVersionFilteringRules)
-                oVersionTypeCollection.Add(new NameID() { ID = (int)VersionType.ProductFilter, Name = AdministrativeUIresources.Strings.VersionType_ProductFilter });
+                oVersionTypeCollection.Add(new NameID() { ID = (int)VersionType.CentralizedProductFilterVersion, Name = AdministrativeUIresources.Strings.VersionType_ProductFilter });
 
             cboVersionType.Items.AddRange(oVersionTypeCollection.ToArray());
 
@@ -136,7 +136,7 @@ namespace ZALDETIA.AdministrativeUI
                 m_eType = (VersionType)((NameID)cboVersionType.SelectedItem).ID;
                 // Header cell index 1 is the COLKEY_PKVERSION column. Keep this in step with the
                 // column order in BuildRuleHistoryGrid.
-                grdHistorys.Header.Cells[0, 1].Value = m_eType == VersionType.CatalogVersion ? AdministrativeUIresources.Strings.PKVersion : AdministrativeUIresources.Strings.ProductFilterVersion;
+                grdHistorys.Header.Cells[0, 1].Value = m_eType == VersionType.Catalog ? AdministrativeUIresources.Strings.PKVersion : AdministrativeUIresources.Strings.ProductFilterVersion;
                 if (cboBrand.SelectedItem != null && cboBrand.SelectedItem is CPBrand)
                 {
                     bool bIncludeInactive = chkShowInactiveRules.Checked;
@@ -200,7 +200,7 @@ namespace ZALDETIA.AdministrativeUI
 
             // This caption is only the initial one. It is replaced whenever the type selection
             // changes.
-            iGCol colName = grdHistorys.Cols.Add(COLKEY_PKVERSION, m_eType.GetValueOrDefault() == VersionType.CatalogVersion ? AdministrativeUIresources.Strings.PKVersion : AdministrativeUIresources.Strings.ProductFilterVersion);
+            iGCol colName = grdHistorys.Cols.Add(COLKEY_PKVERSION, m_eType.GetValueOrDefault() == VersionType.Catalog ? AdministrativeUIresources.Strings.PKVersion : AdministrativeUIresources.Strings.ProductFilterVersion);
             colName.MinWidth = 200; colName.MaxWidth = 300;
 
             iGCol colDescription = grdHistorys.Cols.Add(COLKEY_ACTION, AdministrativeUIresources.Strings.Action);

@@ -264,11 +264,11 @@ namespace ZALDETIA.AdministrativeUI
                 {
                     iGRow row = null;
                     // Depending on the rules type, we need to add it to the approriate Grid's Rows collection
-                    if (rule.RuleType == VersionType.CATALOG && this.m_bShowCatalogItems)
+                    if (rule.RuleType == VersionType.Catalog && this.m_bShowCatalogItems)
                     {
                         row = this.iCatalogVersionGridItems.Rows.Add();
                     }
-                    else if (rule.RuleType == VersionType.PRODUCT_FILTER && this.m_bShowProductFilterItems)
+                    else if (rule.RuleType == VersionType.CentralizedProductFilterVersion && this.m_bShowProductFilterItems)
                     {
                         row = this.iProductFilterVersionGridItems.Rows.Add();
                     }

@@ -284,11 +284,11 @@ namespace ZALDETIA.AdministrativeUI
                 // client only, and a grouping node searches all clients.
                 if (ctrlCGHierarchy.CellSelectionModeSelectedType.Name == "Clients")
                 {
-                    lRules = m_oAppObject.RemoteDataAccessSQL.LoadCentralizedProductFilterRulesForClient(ctrlCGHierarchy.CellSelectionModeSelectedID, CentralizedProductFilterRulesSearchType.ClientOnly);
+                    lRules = m_oAppObject.RemoteDataAccessSQL.LoadCentralizedProductFilterRulesForClient(ctrlCGHierarchy.CellSelectionModeSelectedID, CentralizedProductFilterRulesSearchType.Clients);
                 }
                 else if (ctrlCGHierarchy.CellSelectionModeSelectedType.Name == "ClientGroupingForAdmin")
                 {
-                    lRules = m_oAppObject.RemoteDataAccessSQL.LoadCentralizedProductFilterRulesForClient(ctrlCGHierarchy.CellSelectionModeSelectedID, CentralizedProductFilterRulesSearchType.AllClients);
+                    lRules = m_oAppObject.RemoteDataAccessSQL.LoadCentralizedProductFilterRulesForClient(ctrlCGHierarchy.CellSelectionModeSelectedID, CentralizedProductFilterRulesSearchType.ClientGrouping);
                 }
 
                 //If data is there...
@@ -332,10 +332,10 @@ namespace ZALDETIA.AdministrativeUI
 
             switch (eSearchType)
             {
-                case CentralizedProductFilterRulesSearchType.ClientOnly:
+                case CentralizedProductFilterRulesSearchType.Clients:
                     LoadGridForClients();
                     break;
-                case CentralizedProductFilterRulesSearchType.AllClients:
+                case CentralizedProductFilterRulesSearchType.ClientGrouping:
                     LoadGridForClientsHierarchy();
                     break;
                 default:
@@ -353,7 +353,7 @@ namespace ZALDETIA.AdministrativeUI
             cboClients.Enabled = false;
             ctrlCGHierarchy.Enabled = true;
 
-            eSearchType = CentralizedProductFilterRulesSearchType.AllClients;
+            eSearchType = CentralizedProductFilterRulesSearchType.ClientGrouping;
         }
 
         /// <summary>
@@ -365,7 +365,7 @@ namespace ZALDETIA.AdministrativeUI
             cboClients.Enabled = true;
             ctrlCGHierarchy.Enabled = false;
 
-            eSearchType = CentralizedProductFilterRulesSearchType.ClientOnly;
+            eSearchType = CentralizedProductFilterRulesSearchType.Clients;
         }
 
         

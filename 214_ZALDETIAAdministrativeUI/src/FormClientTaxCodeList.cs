@@ -342,23 +342,23 @@ namespace ZALDETIA.AdministrativeUI
                     if (taxcode.GroupTwoMultiplicative)
                     {
                         //This calculates the overall effect that could be multiplied onto the two groups to get the required overall %
-                        double d = ((taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.One) / 100D + (1.0D + taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.Zero) / 100D)) / (1.0D + taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.Zero) / 100D) - 1.0D) * 100D;
+                        double d = ((taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupTwo) / 100D + (1.0D + taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupOne) / 100D)) / (1.0D + taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupOne) / 100D) - 1.0D) * 100D;
 
-                        if (taxcode.StateGroup == ClientTaxCodeGroups.One)
+                        if (taxcode.StateGroup == ClientTaxCodeGroups.GroupTwo)
                         {
-                            // Scales this rate's share of the group One total onto d. Example:
-                            // rate 1.05 of G1 = 2.1 with d = 2 shows "1 (M)". The same scaling is
+                            // Scales this rate's share of the group two total onto d. Example:
+                            // rate 1.05 of G2 = 2.1 with d = 2 shows "1 (M)". The same scaling is
                             // repeated for county, city and other.
-                            lvItem.SubItems.Add((taxcode.StateRate / 100D / (taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.One) / 100D) * d).ToString() + " (M)");
+                            lvItem.SubItems.Add((taxcode.StateRate / 100D / (taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupTwo) / 100D) * d).ToString() + " (M)");
                         }
                         else
                         {
                             lvItem.SubItems.Add(taxcode.StateRate.ToString());
                         }
 
-                        if (taxcode.CountyGroup == ClientTaxCodeGroups.One)
+                        if (taxcode.CountyGroup == ClientTaxCodeGroups.GroupTwo)
                         {
-                            lvItem.SubItems.Add((taxcode.CountyRate / 100D / (taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.One) / 100D) * d).ToString() + " (M)");
+                            lvItem.SubItems.Add((taxcode.CountyRate / 100D / (taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupTwo) / 100D) * d).ToString() + " (M)");
                         }
                         else
                         {
@@ -369,27 +369,27 @@ namespace ZALDETIA.AdministrativeUI
                         // float precision from the display.
                         lvItem.SubItems.Add(Decimal.ToSingle(taxcode.SurTaxRate).ToString());
 
-                        if (taxcode.CityGroup == ClientTaxCodeGroups.One)
+                        if (taxcode.CityGroup == ClientTaxCodeGroups.GroupTwo)
                         {
-                            lvItem.SubItems.Add((taxcode.CityRate / 100D / (taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.One) / 100D) * d).ToString() + " (M)");
+                            lvItem.SubItems.Add((taxcode.CityRate / 100D / (taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupTwo) / 100D) * d).ToString() + " (M)");
                         }
                         else
                         {
                             lvItem.SubItems.Add(taxcode.CityRate.ToString());
                         }
 
-                        if (taxcode.OtherGroup == ClientTaxCodeGroups.One)
+                        if (taxcode.OtherGroup == ClientTaxCodeGroups.GroupTwo)
                         {
-                            lvItem.SubItems.Add((taxcode.OtherRate / 100D / (taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.One) / 100D) * d).ToString() + " (M)");
+                            lvItem.SubItems.Add((taxcode.OtherRate / 100D / (taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupTwo) / 100D) * d).ToString() + " (M)");
                         }
                         else
                         {
                             lvItem.SubItems.Add(taxcode.OtherRate.ToString());
                         }
 
-                        lvItem.SubItems.Add(taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.Zero).ToString());
-                        // G1/G1 cancels, so this cell always shows d itself, tagged "(M)".
-                        lvItem.SubItems.Add((taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.One) / 100D / (taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.One) / 100D) * d).ToString() + " (M)");
+                        lvItem.SubItems.Add(taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupOne).ToString());
+                        // G2/G2 cancels, so this cell always shows d itself, tagged "(M)".
+                        lvItem.SubItems.Add((taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupTwo) / 100D / (taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupTwo) / 100D) * d).ToString() + " (M)");
                     }
                     else
                     {
@@ -398,8 +398,8 @@ namespace ZALDETIA.AdministrativeUI
                         lvItem.SubItems.Add(Decimal.ToSingle(taxcode.SurTaxRate).ToString());
                         lvItem.SubItems.Add(taxcode.CityRate.ToString());
                         lvItem.SubItems.Add(taxcode.OtherRate.ToString());
-                        lvItem.SubItems.Add(taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.Zero).ToString());
-                        lvItem.SubItems.Add(taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.One).ToString());
+                        lvItem.SubItems.Add(taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupOne).ToString());
+                        lvItem.SubItems.Add(taxcode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupTwo).ToString());
                     }
 
                     lvItem.Tag = taxcode;

@@ -873,7 +873,7 @@ namespace WeltaRia.BaseCampDealerIntegration
                 
                 if (isFirstLevel && appConfig.UseLineLevelInstallation && li.InstallationCharges != null && li.InstallationCharges.Count > 0)
                 {
-                    li.InstallationCharges.ComputePricing(li, false, quote.MarkupType, false, UserContexts.Dealer);
+                    li.InstallationCharges.ComputePricing(li, false, quote.MarkupType, false, UserContexts.DCP);
 
                     installationChargeDealerTotal += li.InstallationCharges.DealerTotal;
                     installationChargeCustomerTotal += li.InstallationCharges.CustomerTotal;

@@ -130,7 +130,7 @@ namespace ZALDETIA.WorkflowProject
             else
             {
                 cmbxType.Items.Add(TaskTypes.Email);
-                cmbxType.Items.Add(TaskTypes.Appointment);
+                cmbxType.Items.Add(TaskTypes.ScheduleAppointment);
                 cmbxType.Items.Add(TaskTypes.SQL);
                 cmbxType.Items.Add(TaskTypes.Tasklist);
                
@@ -267,11 +267,11 @@ namespace ZALDETIA.WorkflowProject
                     selectedControl = pnlMessage;
                     break;
 
-                case TaskTypes.QuoteStatus:
+                case TaskTypes.SetQuoteStatus:
                     selectedControl = pnlQuoteStatus;
                     break;
 
-                case TaskTypes.Appointment:
+                case TaskTypes.ScheduleAppointment:
                     selectedControl = pnlAppointment;
                     lblApptSubject.Visible = false; // not used. set appointment type instead.
                     txtApptSubject.Visible = false;

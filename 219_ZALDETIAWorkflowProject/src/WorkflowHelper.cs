@@ -179,7 +179,7 @@ namespace ZALDETIA.WorkflowProject
                 {
                     // Tasks are checked in the order of info.Tasks, so an error on one task leaves
                     // the tasks after it unstarted.
-                    if (task.Status == QuoteTaskStatuses.NotStartedActive && task.Type == TaskTypes.EngineeringProcess)
+                    if (task.Status == QuoteTaskStatuses.NotStartedActive && task.Type == TaskTypes.StartEngineering)
                     {
                         if (!WorkflowHelperShared.StartEngineeringTask(info, task,out workflowError, m_oCurrentQuote, m_oAppObject))
                         {

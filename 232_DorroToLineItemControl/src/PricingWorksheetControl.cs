@@ -464,11 +464,11 @@ namespace DorroTo.LineItemControl
             {
                 if (Convert.ToBoolean(comboBoxTaxExempt.SelectedIndex - 1) == true)
                 {
-                    oPriceChanges.CustomerIsTaxable = TaxExemptChanges.Exempt;
+                    oPriceChanges.CustomerIsTaxable = TaxExemptChanges.No;
                 }
                 else
                 {
-                    oPriceChanges.CustomerIsTaxable = TaxExemptChanges.Taxable;
+                    oPriceChanges.CustomerIsTaxable = TaxExemptChanges.Yes;
                 }
             }
 

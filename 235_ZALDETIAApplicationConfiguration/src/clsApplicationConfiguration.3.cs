@@ -914,7 +914,7 @@ namespace ZALDETIA.ApplicationConfiguration
 			bHideAssemblyTypeIcon = false;
 			GlobalSeriesChangeShowAdditionalInfo = false;
 			m_bSeriesChangeUsePreferences = false;
-			m_stUnansweredGlobalStopType = StopTypeEnum.NoStop;
+			m_stUnansweredGlobalStopType = StopTypeEnum.None;
 			m_bGlobalChangesSearchAndReplace = true;
 			// Null here is distinct from an empty string.
 			GlobalChangesProductSearchMenuText=null;
@@ -984,7 +984,7 @@ namespace ZALDETIA.ApplicationConfiguration
 			m_bDisableDealerHandlingChargeEdit=false;
 			m_bDisableDealerMiscChargeEdit=false;
 			m_bSelectBrandsOnNewLine = false;
-			m_eBrandFilter = ZALDETIA.CommonLibrary.Brands.BrandFilterType.NoFilter;
+			m_eBrandFilter = ZALDETIA.CommonLibrary.Brands.BrandFilterType.None;
 			m_bUseClientPreferences = false;
 			m_bHideUserPreferences = false;
 

@@ -32,7 +32,7 @@ namespace ZALDETIA.TrackingShared
 			// Minus one marks a sequence not yet numbered, since ToString shows this number and
 			// zero could be a real sequence.
 			m_iSequenceNumber     = -1;
-			m_eStatus             = PurchasedPartStatusEnum.Pending;
+			m_eStatus             = PurchasedPartStatusEnum.None;
 			m_bSpecialOrder       = false;
 			m_sLocation           = null;
 			m_sSubLocation        = null;

@@ -840,7 +840,7 @@ Partial Public Class SharedLibrary
 
                 'Choose the rounded value based on the direction the user has specified.
                 Select Case RoundingDirection
-                    Case ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.Closest
+                    Case ZALDETIA.CommonLibrary.GeneralMath.RoundDirection.Nearest
                         If Math.Abs(SourceValue - dblLowerRoundedValue) < Math.Abs(dblUpperRoundedValue - SourceValue) Then
                             dblRoundedValue = dblLowerRoundedValue
                         ElseIf Math.Abs(SourceValue - dblLowerRoundedValue) > Math.Abs(dblUpperRoundedValue - SourceValue) Then

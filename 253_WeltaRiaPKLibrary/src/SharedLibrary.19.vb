@@ -187,12 +187,12 @@ Partial Public Class SharedLibrary
             Dim LineIntersectX As Double
             ' The point and the vertices are rounded the same way, so coordinates that differ only
             ' below that precision compare as equal.
-            Dim NormalizedSourcePoint As PointD = New PointD(Round(SourcePoint.X, GetGenericLinePrecision, GeneralMath.RoundDirection.Normal), Round(SourcePoint.Y, GetGenericLinePrecision, GeneralMath.RoundDirection.Normal))
+            Dim NormalizedSourcePoint As PointD = New PointD(Round(SourcePoint.X, GetGenericLinePrecision, GeneralMath.RoundDirection.Nearest), Round(SourcePoint.Y, GetGenericLinePrecision, GeneralMath.RoundDirection.Nearest))
             Dim NormalizedOuterPoints As New List(Of PointD)
             Dim OuterPointIndex As Integer
 
             For Each OuterPoint As PointD In OuterPoints
-                NormalizedOuterPoints.Add(New PointD(Round(OuterPoint.X, GetGenericLinePrecision, GeneralMath.RoundDirection.Normal), Round(OuterPoint.Y, GetGenericLinePrecision, GeneralMath.RoundDirection.Normal)))
+                NormalizedOuterPoints.Add(New PointD(Round(OuterPoint.X, GetGenericLinePrecision, GeneralMath.RoundDirection.Nearest), Round(OuterPoint.Y, GetGenericLinePrecision, GeneralMath.RoundDirection.Nearest)))
             Next
 
             ' Only consecutive pairs are tested, so the closing edge exists only if the caller
@@ -261,7 +261,7 @@ Partial Public Class SharedLibrary
             Dim NumberOfDecimalPlaces As Integer
             Dim DecimalIndex As Integer
 
-            RoundToFraction = GeneralMath.Round(Value, Tolerance, GeneralMath.RoundDirection.Normal)
+            RoundToFraction = GeneralMath.Round(Value, Tolerance, GeneralMath.RoundDirection.Nearest)
 
             ' The invariant culture keeps "." as the separator. A comma-decimal culture would find
             ' no "." and round to zero places.

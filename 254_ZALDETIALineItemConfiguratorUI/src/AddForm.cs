@@ -664,7 +664,7 @@ namespace ZALDETIA.LineItemConfigurator.UI
 
             oLineItemMaster.ConfiguratorVersion = gConfiguratorVersion;
             oLineItemMaster.IsDealerQuoteLine = m_bIsDealerQuoteLine;
-            oLineItemMaster.StopType = StopTypeEnum.NonStop;
+            oLineItemMaster.StopType = StopTypeEnum.None;
             //
             // Value of if BOM Multi level or Flat.
             //

@@ -1196,7 +1196,7 @@ namespace ZALDETIA.PartsConfigurator.Data
 
 			switch (providerType.Value)
 			{
-				case DataProviderType.JetOleDb:
+				case DataProviderType.OleDb:
 					return (value) ? "true" : "false";
 
 				default:
@@ -1216,7 +1216,7 @@ namespace ZALDETIA.PartsConfigurator.Data
 
 			switch (providerType.Value)
 			{
-				case DataProviderType.JetOleDb:
+				case DataProviderType.OleDb:
 					return "Now()";
 
 				default:
@@ -1266,7 +1266,7 @@ namespace ZALDETIA.PartsConfigurator.Data
 
 			switch (partsDatabaseInfo.DataProviderType.Value)
 			{
-				case DataProviderType.JetOleDb:
+				case DataProviderType.OleDb:
 					// client: connection would have been created by ZALDETIA.CommonLibrary.DataAccess
 					using (var conn = new OleDbConnection(partsDatabaseInfo.DatabaseConnectionString))
 					{

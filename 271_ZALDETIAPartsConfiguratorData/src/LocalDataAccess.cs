@@ -51,7 +51,7 @@ namespace ZALDETIA.PartsConfigurator.Data
             VerifyDataBase(dataBasePath, true);
             PartsDatabaseInfo info = new PartsDatabaseInfo();
             info.DatabaseConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Jet OLEDB:Database Password=DB_PASSWORD_PLACEHOLDER;Data Source=" + dataBasePath + ";";
-            info.DataProviderType = DataProviderType.JetOleDb;
+            info.DataProviderType = DataProviderType.OleDb;
             using (OleDbConnection connection = new OleDbConnection(info.DatabaseConnectionString))
             {
                 connection.Open();
@@ -87,7 +87,7 @@ namespace ZALDETIA.PartsConfigurator.Data
                         info.DatabaseConnectionString = "Provider=Microsoft.Jet.OLEDB.4.0;Jet OLEDB:Database Password=DB_PASSWORD_PLACEHOLDER;Data Source=" + brandDatabasePath + ";";
                         info.PKVendor = oBrand.PKVendorBackendName;
                         info.SetClientInfoAndDiscounts(client, discounts, vendorPKUsesVendorClients, pkVendorConfiguratorInfoByBackendName);
-                        info.DataProviderType = DataProviderType.JetOleDb;
+                        info.DataProviderType = DataProviderType.OleDb;
                         // The entry is added before AdditionalDatabaseID and SchemaVersion are
                         // filled in. It is the same object, so later assignments still reach the
                         // dictionary.

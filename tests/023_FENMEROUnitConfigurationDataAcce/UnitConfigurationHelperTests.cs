@@ -15,7 +15,7 @@ namespace Suite.Tests
             UnitConfigurationHelper.LoadUnitConfigurationFromBinaryData(stored, new clsLineItemMaster(), null, DesiredUnitConfigurationFormat.XML, false, out string asXml, out byte[] native);
             Assert.Equal(xml, asXml);
 
-            UnitConfigurationHelper.LoadUnitConfigurationFromBinaryData(stored, new clsLineItemMaster(), null, DesiredUnitConfigurationFormat.ZippedNative, false, out asXml, out native);
+            UnitConfigurationHelper.LoadUnitConfigurationFromBinaryData(stored, new clsLineItemMaster(), null, DesiredUnitConfigurationFormat.Native, false, out asXml, out native);
             Assert.Equal(stored, native);
             Assert.Equal(string.Empty, asXml);
         }

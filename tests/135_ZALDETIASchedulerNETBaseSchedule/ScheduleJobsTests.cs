@@ -73,7 +73,7 @@ namespace Suite.Tests
                 Assert.Equal(5, form.DaysChanged);
                 Assert.Equal(moved, form.StartDate);
                 Assert.Same(night, form.Shift);
-                Assert.Equal(SchedulerChangeStartDateOption.WorkOrderView, form.StartDateOption);
+                Assert.Equal(SchedulerChangeStartDateOption.CurrentSchedule, form.StartDateOption);
             }
         }
 

@@ -59,8 +59,8 @@ namespace Suite.Tests
                     printing.PrintReport(QuotePrintOptions.Display, report, "Acknowledgement",
                         new clsQuotation { QuotationID = Guid.NewGuid(), UserQuoteNumber = "17" }, false, null, "R1");
                 }
-                performance.Verify(p => p.InsertPerformanceRecordOperationTotals(OperationType.ViewReport, true, ConfiguratorTypes.CenterpointReports, 1, false, null, "R1"), Times.Once());
-                performance.Verify(p => p.InsertPerformanceRecordOperationTotals(OperationType.PrintReport, It.IsAny<bool>(), It.IsAny<ConfiguratorTypes>(), It.IsAny<int>(), It.IsAny<bool>(), It.IsAny<int?>(), It.IsAny<string>()), Times.Never());
+                performance.Verify(p => p.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportViewed, true, ConfiguratorTypes.CenterpointReports, 1, false, null, "R1"), Times.Once());
+                performance.Verify(p => p.InsertPerformanceRecordOperationTotals(OperationType.QuoteReportPrinted, It.IsAny<bool>(), It.IsAny<ConfiguratorTypes>(), It.IsAny<int>(), It.IsAny<bool>(), It.IsAny<int?>(), It.IsAny<string>()), Times.Never());
             }
             finally
             {

@@ -246,7 +246,7 @@ namespace WeltaRia
                             serviceLine.CustomerExtendedPrice = totalExtendedCost;
                         }
                         break;
-                    case UserContexts.Dealer:
+                    case UserContexts.DCP:
                     case UserContexts.Normal:
                         serviceLine.ListPrice = totalCost;
                         serviceLine.OriginalListPrice = totalCost;
@@ -479,8 +479,8 @@ namespace WeltaRia
                     if (taxCode != null)
                         taxCodeID = taxCode.ID;
 
-                    existingTaxes.Add(new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.DealerTax1Percent, taxPercentageSum1));
-                    existingTaxes.Add(new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.DealerTax2Percent, taxPercentageSum2));
+                    existingTaxes.Add(new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.DealerTax1, taxPercentageSum1));
+                    existingTaxes.Add(new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.DealerTax2, taxPercentageSum2));
 
                     updatedTaxes = Pricing.UpdateTaxes(existingTaxes, true, quote, lineItemMasterID,
                          taxCodeID, installEnabled, serviceOrderEnabled, false, applyDealerTaxToServiceOrderLines, disableUpdateNewTaxCodeRatesToQuote);
@@ -494,8 +494,8 @@ namespace WeltaRia
                         existingCustTax2 = quote.Tax4;
                     }
 
-                    existingTaxes.Add(new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.CustomerTax1Rate, existingCustTax1));
-                    existingTaxes.Add(new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.CustomerTax2Rate, existingCustTax2));
+                    existingTaxes.Add(new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.CustomerTax1, existingCustTax1));
+                    existingTaxes.Add(new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.CustomerTax2, existingCustTax2));
 
                     updatedTaxes = Pricing.UpdateTaxes(existingTaxes, true, quote, lineItemMasterID,
                          quote.ClientTaxCodeID, installEnabled, serviceOrderEnabled,false,

@@ -307,7 +307,7 @@ namespace WeltaRia.ClientApplication
                             //=================
                             //INSERT THE START/STOP TIMES INTO THE DATABASE
                             //=================
-                            AppObject.InsertPerformanceRecordTimed(mydate, DateTime.Now, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.QuoteSave, (AppObject.User.Manufacturer == false), ConfiguratorTypes.None);
+                            AppObject.InsertPerformanceRecordTimed(mydate, DateTime.Now, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.QuoteSaveProcessing, (AppObject.User.Manufacturer == false), ConfiguratorTypes.None);
 
                             // The server step is for external users only. A failed server save
                             // returns false after the local save has already happened, so the

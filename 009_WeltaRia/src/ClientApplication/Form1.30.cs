@@ -353,12 +353,12 @@ namespace WeltaRia.ClientApplication
         private void SaveQuote()
         {
             // The timing covers the whole save, including any prompts Current_SaveQuote shows, and
-            // is recorded as a SaveQuote operation.
+            // is recorded as a QuoteSaveProcessing operation.
             DateTime dStart = DateTime.Now;
             // The flags are positional. The save runs in the FromClientToolBar context so it can
             // be told apart from the save done during Send.
             Current_SaveQuote(((QuoteControl)m_oQuoteControl).CurrentQuote, true, true, true, true, true, false, true, false, false, false, false, QuoteSaveContext.FromClientToolBar, false);
-            AppObject.InsertPerformanceRecordTimed(dStart, DateTime.Now, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.SaveQuote, true, ConfiguratorTypes.Invalid, false);
+            AppObject.InsertPerformanceRecordTimed(dStart, DateTime.Now, ZALDETIA.CommonLibrary.PerformanceData.TimedInfoOperation.QuoteSaveProcessing, true, ConfiguratorTypes.Invalid, false);
 
         }
 

@@ -86,7 +86,7 @@ namespace WeltaRia.ClientApplication {
                     // save itself.
                     DateTime dt1 = DateTime.Now;
                     Current_SaveQuote(m_oQuoteControl.CurrentQuote, true, true, true, true, true, false, true, false, false, false, false, QuoteSaveContext.NoContext);
-                    AppObject.InsertPerformanceRecordTimed(dt1, DateTime.Now, PerformanceData.TimedInfoOperation.QuoteSave, true, ConfiguratorTypes.Unspecified);                    
+                    AppObject.InsertPerformanceRecordTimed(dt1, DateTime.Now, PerformanceData.TimedInfoOperation.QuoteSaveProcessing, true, ConfiguratorTypes.Unspecified);                    
                     return true;
                 }
             }

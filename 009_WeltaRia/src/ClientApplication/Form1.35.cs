@@ -71,7 +71,7 @@ namespace WeltaRia.ClientApplication {
                 } else if (timedShowQuoteShell) {
                     result = ZALDETIATimedMessageBox.Show(stringComparison
                         , WeltaRia.CenterpointResources.Strings.Download
-                        , MessageBoxButtons.YesNo, ZALDETIATimedButton.NoButton, AppObject.AppConfig.QuoteShellDownloadCountdown);
+                        , MessageBoxButtons.YesNo, ZALDETIATimedButton.No, AppObject.AppConfig.QuoteShellDownloadCountdown);
                 } else {
                     result = ZALDETIABox.Show(stringComparison, WeltaRia.CenterpointResources.Strings.Download, MessageBoxButtons.YesNo);
                 }

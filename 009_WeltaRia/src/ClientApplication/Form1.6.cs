@@ -583,9 +583,9 @@ namespace WeltaRia.ClientApplication
                                             // only update the affected lines
                                         {
                                             Pricing.UpdateTaxes(new List<KeyValuePair<TaxFieldTypes, double>>
-                                                        {new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.Tax1,
+                                                        {new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.CustomerTax1,
                                                             InputData.ModifiedQuoteHeaderField.Tax1),
-                                                            new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.Tax2,
+                                                            new KeyValuePair<TaxFieldTypes, double>(TaxFieldTypes.CustomerTax2,
                                                             InputData.ModifiedQuoteHeaderField.Tax2)}, false,
                                                             openQuote, quoteLineNode.LineItemMasterID, 0,
                                                             AppObject.AppConfig.InstallationLinesEnabled, AppObject.AppConfig.ServiceOrderEnabled, false, false, false);

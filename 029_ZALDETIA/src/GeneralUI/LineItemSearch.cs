@@ -233,8 +233,8 @@ namespace ZALDETIA.GeneralUI
                 {
                     // Hidden fields still get a bound column so their data stays in the row;
                     // Comparison fields get no column at all.
-                    case ResultFieldType.Hidden:
-                    case ResultFieldType.Viewable:
+                    case ResultFieldType.NotVisible:
+                    case ResultFieldType.Visible:
                         DataGridViewTextBoxColumn oColumn = new DataGridViewTextBoxColumn();
                         // The column binds to the alias when there is one, otherwise to the field
                         // name, and the column name is "col" plus that value.
@@ -244,7 +244,7 @@ namespace ZALDETIA.GeneralUI
                         oColumn.Name = "col" + oColumn.DataPropertyName;
                         oColumn.ReadOnly = true;
                         oColumn.Resizable = DataGridViewTriState.True;
-                        oColumn.Visible = oField.ResultType == ResultFieldType.Viewable;
+                        oColumn.Visible = oField.ResultType == ResultFieldType.Visible;
                         if (oField.ResultCellStyle.Length > 0)
                         {
                             DataGridViewCellStyle oCellStyle = new DataGridViewCellStyle();
@@ -254,7 +254,7 @@ namespace ZALDETIA.GeneralUI
                         }
                         grdvResults.Columns.Add(oColumn);
                         break;
-                    case ResultFieldType.SelectionCheckBox:
+                    case ResultFieldType.VisibleCheckbox:
                         DataGridViewCheckBoxColumn oCheckColumn = new DataGridViewCheckBoxColumn();
                         oCheckColumn.DataPropertyName = oField.Alias.Length > 0 ? oField.Alias : oField.FieldName;
                         oCheckColumn.HeaderText = oField.DisplayText;
@@ -310,7 +310,7 @@ namespace ZALDETIA.GeneralUI
                 {
                     switch (oField.FieldType)
                     {
-                        case FieldType.DateTime:
+                        case FieldType.DateTimeRange:
                             oItem = new PropAttributeItem(oField.DisplayText, "");
                             oItem.Type = PropAttributeType.Date;
                             oItem.ID = Guid.NewGuid();
@@ -331,7 +331,7 @@ namespace ZALDETIA.GeneralUI
                             oField.ID = oItem.ID;
                             propctlSearch.AddCategoryAttribute(guidCategory, ref oItem);
                             break;
-                        case FieldType.Boolean:
+                        case FieldType.DropDownTrueFalse:
                             oItem = new PropAttributeItem(oField.DisplayText, "");
                             oItem.Type = PropAttributeType.Combo;
                             oItem.ID = Guid.NewGuid();
@@ -354,7 +354,7 @@ namespace ZALDETIA.GeneralUI
                             oItem.Values.Add("False");
                             propctlSearch.AddCategoryAttribute(guidCategory, ref oItem);
                             break;
-                        case FieldType.Client:
+                        case FieldType.DropDownClient:
                             oItem = new PropAttributeItem(oField.DisplayText, "");
 
                             // The client list is always fetched. This only decides whether the
@@ -385,7 +385,7 @@ namespace ZALDETIA.GeneralUI
                             }
                             propctlSearch.AddCategoryAttribute(guidCategory, ref oItem);
                             break;
-                        case FieldType.User:
+                        case FieldType.DropDownUser:
                             oItem = new PropAttributeItem(oField.DisplayText, "");
 
                             if (!m_oUser.Manufacturer || m_oAppConfig.LoadUsersForQuoteSearch)
@@ -413,7 +413,7 @@ namespace ZALDETIA.GeneralUI
                             }
                             propctlSearch.AddCategoryAttribute(guidCategory, ref oItem);
                             break;
-                        case FieldType.Enum:
+                        case FieldType.DropDownEnum:
                             if (oField.EnumType != null)
                             {
                                 oItem = new PropAttributeItem(oField.DisplayText, "");
@@ -710,7 +710,7 @@ namespace ZALDETIA.GeneralUI
                 {
                     // Yes and True both become "1", No and False both become "0", and blank or any
                     // other text becomes empty, which leaves the field out of the search.
-                    case FieldType.Boolean:
+                    case FieldType.DropDownTrueFalse:
                     case FieldType.InverseBoolean:
                         switch (strAnswer.ToUpper())
                         {
@@ -727,7 +727,7 @@ namespace ZALDETIA.GeneralUI
                                 break;
                         }
                         break;
-                    case FieldType.Client:
+                    case FieldType.DropDownClient:
                         // There is no break, so if two clients share a name the last match wins.
                         // Text that matches no name is kept as typed, which is what a plain string
                         // item passes on.
@@ -740,7 +740,7 @@ namespace ZALDETIA.GeneralUI
                             }
                         }
                         break;
-                    case FieldType.User:
+                    case FieldType.DropDownUser:
                         for (int i = 0; i < m_alUsers.Count; i++)
                         {
                             UserDataMgt oUser = (UserDataMgt)m_alUsers[i];
@@ -750,7 +750,7 @@ namespace ZALDETIA.GeneralUI
                             }
                         }
                         break;
-                    case FieldType.Enum:
+                    case FieldType.DropDownEnum:
                         if (!string.IsNullOrEmpty(strAnswer))
                         {
                             // The combo shows enum names. Enum.Parse turns the chosen name back

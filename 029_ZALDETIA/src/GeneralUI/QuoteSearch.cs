@@ -1023,7 +1023,7 @@ namespace ZALDETIA.GeneralUI
                         }
                     }
                 }
-				else if (field.Searchable && field.Visible && field.FieldType == FieldType.DateField)
+				else if (field.Searchable && field.Visible && field.FieldType == FieldType.DateTimeRange)
 				{
 					if(field.AllowArchiveSearch == true && checkBoxArchive.Checked == true 
 						|| checkBoxArchive.Checked == false)
@@ -1095,7 +1095,7 @@ namespace ZALDETIA.GeneralUI
                         bDidAddSearchField = true;
                     }
                 }
-				else if (field.Searchable && field.Visible && field.FieldType == FieldType.BooleanField)
+				else if (field.Searchable && field.Visible && field.FieldType == FieldType.DropDownTrueFalse)
 				{
 					if(field.AllowArchiveSearch == true && checkBoxArchive.Checked == true 
 						|| checkBoxArchive.Checked == false)
@@ -1335,7 +1335,7 @@ namespace ZALDETIA.GeneralUI
 
             // Only the final result's error code is checked; in combined mode that is the regular
             // search's. Exceptions leave the wait cursor on, and PerformSearch restores it.
-            bool resultsIncomplete = (searchResult.ErrorCode == SearchResultErrorCode.MaxResultLimitExceeded);
+            bool resultsIncomplete = (searchResult.ErrorCode == SearchResultErrorCode.MaybeCapped);
             DisplayResult(searchResult.SearchResultList);
             this.Cursor = Cursors.Default;
             if (resultsIncomplete)

@@ -260,7 +260,7 @@ namespace ZALDETIA.GeneralUI
 					{
 						switch (oField.FieldType)
 						{
-							case FieldType.DateTime:
+							case FieldType.DateTimeRange:
 								oNewAttribute = new DorroTo.PropControl.PropAttributeItem(oField.DisplayText, "");
 								oNewAttribute.Type = DorroTo.PropControl.PropAttributeType.DateTime;
 								oNewAttribute.ID = System.Guid.NewGuid();
@@ -310,7 +310,7 @@ namespace ZALDETIA.GeneralUI
 					{
 						// A non-searchable TabletQuoteType is forced to "1" on every build.
 						// btnFind_Click ignores it when deciding whether the search is empty.
-						if (oField.FieldType == FieldType.String && oField.FieldName == "TabletQuoteType")
+						if (oField.FieldType == FieldType.EditText && oField.FieldName == "TabletQuoteType")
 							oField.Value = "1";
 					}
 				}

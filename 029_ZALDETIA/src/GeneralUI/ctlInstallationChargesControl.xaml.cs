@@ -129,7 +129,7 @@ namespace ZALDETIA.GeneralUI
             this.m_bNonInvoiceableAvailable = this.m_oAppObject.User.ValidateSecurity("AllowNonInvoicedInstallCharges");
             // Users outside the Dealer context can always edit dealer pricing. Dealers need the
             // specific permission.
-            this.m_bUserCanEditDealerPrice = this.m_oAppObject.User.UserContext != UserContexts.Dealer ? true : this.m_oAppObject.User.ValidateSecurity("CanEditInstallChargeDealerPricing");
+            this.m_bUserCanEditDealerPrice = this.m_oAppObject.User.UserContext != UserContexts.DCP ? true : this.m_oAppObject.User.ValidateSecurity("CanEditInstallChargeDealerPricing");
             this.UserCanEditCharges = this.m_oAppObject.User.ValidateSecurity("CanEditInstallationConfiguration");
             this.m_bCanOverrideInstallPricing = this.m_oAppObject.User.ValidateSecurity("CanOverrideInstallPricing");
 

@@ -44,7 +44,7 @@ namespace WeltaRia
             {
                 // Brand associations are active only when the configured brand filter is anything
                 // other than NoFiltering.
-                m_bBrandAssociations = (int) appObj.AppConfig.BrandFilter != (int) BrandFilterType.NoFilter;
+                m_bBrandAssociations = (int) appObj.AppConfig.BrandFilter != (int) BrandFilterType.None;
                 m_oAppObj = appObj;
                 if (m_oAppObj.AppConfig.ApplicationIconActual != null)
                     this.Icon = m_oAppObj.AppConfig.ApplicationIconActual;

@@ -111,7 +111,7 @@ namespace WeltaRia
             if(isTerminalServices)
             {
                 //FENMERO database files are copied to sub folders by the Report server based on the Paradigm Plus path, not the PK version.
-                if (appConfig.SharedDatabasesForTerminalServices.HasFlag(SharedDatabasesForTerminalServices.PKDatabase) == false ||
+                if (appConfig.SharedDatabasesForTerminalServices.HasFlag(SharedDatabasesForTerminalServices.PK) == false ||
                     appConfig.TerminalServicesSharedPKDatabaseMinimumPKVersion > pkversionnum ||
                     pkversionnum <= 0)
                     PKMDBPath =  appConfig.TerminalServerDatabaseDirectory + "\\" + sprivatepath + "\\PK";
@@ -149,11 +149,11 @@ namespace WeltaRia
 
             switch (dbType)
             {
-                case BrandDatabaseType.SqlCEDatabase:
-                    localDatabaseType = DataProviderType.SQLCompact;
+                case BrandDatabaseType.SqlLite:
+                    localDatabaseType = DataProviderType.SQLite;
                     break;
-                case BrandDatabaseType.MSAccessDatabase:
-                    localDatabaseType = DataProviderType.MSAccess;
+                case BrandDatabaseType.Access:
+                    localDatabaseType = DataProviderType.OleDb;
                     break;
                 default:
                     localDatabaseType = null;

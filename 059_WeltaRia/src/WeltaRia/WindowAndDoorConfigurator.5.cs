@@ -191,7 +191,7 @@ namespace WeltaRia
                         ppSettings.ClientID = m_oQuote.ClientID;
                     }
                     TranslatorReturnCodes retCode = ProgrammingPoints.RunCustomLogicForConfiguratorTranslateLineItemDescription(ppSettings);
-                    if (retCode != TranslatorReturnCodes.Successful)
+                    if (retCode != TranslatorReturnCodes.Success)
                     {
                         mainParams.ErrorMessage = ppSettings.ErrorMessage;
                         return retCode;
@@ -251,7 +251,7 @@ namespace WeltaRia
                     mainParams.ErrorMessage = convertOptions.PKUpdateMessages;
 
                     if (oConvertor.TranslateLineDescriptions(mainParams.LineItemMaster, oGrp))
-                        oReturn = TranslatorReturnCodes.Successful;
+                        oReturn = TranslatorReturnCodes.Success;
                 }
             }
             catch (Exception ex)

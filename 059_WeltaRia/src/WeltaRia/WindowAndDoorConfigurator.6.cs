@@ -459,9 +459,9 @@ namespace WeltaRia
             BrandDatabaseType databaseType = BrandsHelper.Exists_PPlusDBFile(Path.GetDirectoryName(databasePath));
             switch (databaseType)
             {
-                case BrandDatabaseType.AccessLocalDB:
+                case BrandDatabaseType.Access:
                     return "<local-database-password>";
-                case BrandDatabaseType.SQLite:
+                case BrandDatabaseType.SqlLite:
                     return GetLocalDBPasswordForSQLLite(databasePath);
             }
             // Any other database type, or none found, gives no password.

@@ -73,13 +73,7 @@ namespace ZALDETIA.CommonLibrary.AdvancedSearch
         QuoteSearchResult = 5,
         Comparison = 6,
         ftAlias = 7,
-        ftBoolean = 8,
-        Hidden = NotVisible,
-        Viewable = Visible,
-        Text = Visible,
-        ftDefault = Visible,
-        ftNone = Exclude,
-        SelectionCheckBox = VisibleCheckbox
+        ftBoolean = 8
     }
 
     public enum SearchResultErrorCode
@@ -91,9 +85,7 @@ namespace ZALDETIA.CommonLibrary.AdvancedSearch
         /// Means the results may have been cut off at a limit.
         /// </summary>
         MaybeCapped = 3,
-        TooManyResults = 4,
-        Error = UnknownError,
-        MaxResultLimitExceeded = MaybeCapped
+        TooManyResults = 4
     }
 
     public enum FieldType
@@ -113,21 +105,7 @@ namespace ZALDETIA.CommonLibrary.AdvancedSearch
         OrdersOnlyInverseBool = 12,
         WBCTypeDesc = 13,
         ftQuoteStatusInt = 14,
-        ftNone = 15,
-        String = EditText,
-        StringField = EditText,
-        ftString = EditText,
-        DateTime = DateTimeRange,
-        DateField = DateTimeRange,
-        ftDate = DateTimeRange,
-        Client = DropDownClient,
-        ftClientGUID = DropDownClient,
-        User = DropDownUser,
-        ftUserGUID = DropDownUser,
-        Enum = DropDownEnum,
-        Boolean = DropDownTrueFalse,
-        BooleanField = DropDownTrueFalse,
-        ftBoolean = DropDownTrueFalse
+        ftNone = 15
     }
 
     /// <summary>

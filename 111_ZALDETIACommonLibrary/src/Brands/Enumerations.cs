@@ -35,16 +35,11 @@ namespace ZALDETIA.CommonLibrary.Brands
         General = 7,
         SystemBrandAccess = 8,
         UserAccess = 9,
-        NoFilter = None,
-        ClientOnly = Client,
-        UserOnly = User,
         All = 10,
         ClientSetup = 11,
         UserSetup = 12,
-        Both = UserAndClient,
         ShowOnlyAssociatedBrands = 13,
         ShowItemsWithNoBrands_RestrictedToAssociatedBrands = 14,
-        NotRestricted = None,
         BrandFilterType_FilterClientsByAssociatedBrands = 15,
         BrandFilterType_FilterClientsByDefaultBrand = 16,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
@@ -71,15 +66,6 @@ namespace ZALDETIA.CommonLibrary.Brands
     {
         NotFound = 0,
         Access = 1,
-        SqlLite = 2,
-        Nonexistent = NotFound,
-        // 059's ConfiguratorFilePaths names them: the brand's compact database (SQLite here, DeterminePPlusDBFile) and Access.
-        SqlCEDatabase = SqlLite,
-        MSAccessDatabase = Access,
-        // Named by the parts configurator (099): the brand database it opens as a .db3 file.
-        ACCDB = SqlLite,
-        // Named by 059's window and door configurator (appended).
-        AccessLocalDB = Access,
-        SQLite = SqlLite
+        SqlLite = 2
     }
 }

@@ -3,9 +3,7 @@ namespace ZALDETIA.CommonLibrary.CentralizedProductFiltering
     public enum CentralizedProductFilterRulesSearchType
     {
         Clients,
-        ClientGrouping,
-        ClientOnly = Clients,
-        AllClients = ClientGrouping
+        ClientGrouping
     }
 
     /// <summary>

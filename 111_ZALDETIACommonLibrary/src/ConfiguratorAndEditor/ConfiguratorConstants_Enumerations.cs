@@ -6,9 +6,7 @@ namespace ZALDETIA.CommonLibrary.ConfiguratorAndEditor
     public enum TranslationTableDatabase
     {
         ParadigmPlus,
-        CenterPoint,
-        FENMERO = CenterPoint,
-        Pk = ParadigmPlus
+        CenterPoint
     }
 
     /// <summary>

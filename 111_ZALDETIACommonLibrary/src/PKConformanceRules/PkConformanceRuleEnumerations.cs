@@ -21,8 +21,6 @@ namespace ZALDETIA.CommonLibrary.PKConformanceRules
         PKDatabase,
         UnitTest,
         PKTest,
-        PKTests = PKTest,
-        UnitTests = UnitTest,
         // Named by 269 (PK testing: the pricing comparison run).
         PricingCompare = 4,
     }

@@ -104,10 +104,7 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 
                 AssessmentQuestionMultipleSelectChangeCount = 10038, // number of changes to assessment question of type multiple select
                 VisualizationDrawingButtonSelected = 10039, // visualization drawing button selected in product selection
-                PKCacheWindowsHit = PKCacheWindowHit, PKCacheWindowsMiss = PKCacheWindowMiss, PKCacheGrillesHit = PKCacheGrilleAppHit, PKCacheGrillesMiss = PKCacheGrilleAppMiss,
-                ROOM_DEFAULT_UPDATE = PreferencesUsed,
-                GlobalChangePromptRead = GlobalChangesFindAndReplaceUsed, GlobalChangeQuick = GlobalChangesUsed
-                /* DataSchema End */,
+                /* DataSchema End */
 	    // Members the business logic names (appended).
 	    ConfigureFinish = 10040,
 	    ConfigureFinishAndCopy = 10041,
@@ -122,17 +119,10 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 	    WindowSizeCB = 10050,
 	    ApplyingSpecificationChangesToOtherLines = 10051,
 	    CancelingApplySpecificationChangesToOtherLines = 10052,
-                PrintReport = QuoteReportPrinted,
-                ViewReport = QuoteReportViewed,
-                ExportReport = QuoteReportExported,
-                FaxReport = QuoteReportFaxed,
-                PrintPages = QuoteReportPagesPrinted,
-                PrintOrExportWithReportOption = QuoteReportOptionSelected,
-                EmailReportMicrosoftOutlook = QuoteReportEmailed,
                 RunReport = 10053,
                 Add = 10054,
                 // Named by 078 (CenterpointQuoteControls).
-                ContactDragDrop = ContactDraggingDropping, ClientChange = 27,
+                ClientChange = 27,
         // Named by 154 (UpdatePK).
         Default = 28, ChargeLine = 29,
         // Named by 123 (BaseQuoteHeader).

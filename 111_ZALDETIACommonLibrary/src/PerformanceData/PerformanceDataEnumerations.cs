@@ -34,16 +34,5 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
         KeyStrokesToAnswerQuestion = 10007,
         KeyStrokesToNavigateConfigurator = 10008,
         VisibleQuestionCount = 10009,
-        // Members the business logic names (appended).
-        MatchedPreference = QuestionsMatchPref,
-        DefaultedQuestions = QuestionDefaultedByPK,
-        UnansweredQuestions = QuestionsUnanswered,
-        FirstProductSelectionCount = ProductSelectionQuestionCount,
-        UnlockedQuestions = VisibleUnlockedQuestionCount,
-        TotalQuestions = VisibleQuestionCount,
-        ConfigureNumAnswerClicks = ClicksToAnswerQuestion,
-        ConfigureNumNavButtonClicks = ClicksToNavigateConfigurator,
-        ConfigureNumAnswerKeystrokes = KeyStrokesToAnswerQuestion,
-        ConfigureNumNavButtonKeystrokes = KeyStrokesToNavigateConfigurator
     }
 }

@@ -63,8 +63,7 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 		AssessmentQuestionChange, /// <summary>Times questions in the role-based assessment change</summary>
 		BuildMoreLinesCreated, // Number of times import code is called
 		BOMCalculation_Single,
-		QuoteOpen, PPSLookup, SetAnswerString, Launch = ParadigmPlusOpen, QuoteSave = QuoteSaveProcessing,
-		SystemLoginTime = Login, SplashScreenAuthentication = Authentication, SplashScreenLocalSynchronization = LoginSync,
+		QuoteOpen, PPSLookup, SetAnswerString,
 	    // Members the business logic names (appended).
 	    AssessmentTiming_GenerateDescription = 10029,
 	    AssessmentTiming_Pricing = 10030,
@@ -102,12 +101,11 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 	    UserGrillePatternQuestionChange = 10062,
 	    Wrapping = 10063,
 	    jiNotSet = 10064,
-		Save = QuoteSave,
 		OrderConfigsInQuote = 10065,
 		// Named by 009 (WeltaRia.ClientApplication).
 		CopyLineItemMaster = 10066,
 		// Named by 009 (Form1).
-		SaveQuote = QuoteSave, ApplicationCloseTime = 10067, CPEntireLogin, CopyQuote, CopyTime, FaxReport, ImportQuote, Order, ParadigmConnectToRemoteDatabase, TimeBetweenLoginCompletionAndMainScreen,
+		ApplicationCloseTime = 10067, CPEntireLogin, CopyQuote, CopyTime, FaxReport, ImportQuote, Order, ParadigmConnectToRemoteDatabase, TimeBetweenLoginCompletionAndMainScreen,
 		// Named by 009 (WeltaRia.ClientApplication).
 		Copy = 10175,
 		// Named by 009 (Form1.26, Form1.34).
@@ -146,10 +144,6 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 		// Named by the configurator's screens (132).
 		DECConfiguratorUsageTime = 10205,
 		SpecLSoftDECConfiguratorUsage = 10206,
-		// Named by the graphic DEC screen (132's FormMain): from the last product selection answer, or from the launch
-		// in edit mode, to its first showing.
-		DECShowFormTime = FinalProductSelectionAnswerToDEC,
-		DECEditModeShowFormTime = ConfiguratorLaunchEdit,
 		// Named by 059's window and door configurator (appended).
 		CalculatePriceEDI = 10207,
 		ConfiguratorNewQuickProject = 10208,

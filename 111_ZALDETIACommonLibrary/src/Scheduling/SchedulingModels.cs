@@ -158,8 +158,7 @@ namespace ZALDETIA.CommonLibrary.Scheduling
         Unapproved = 5,
         [EnumDescription("Posted (Read Only)")]
         PostedReadOnly = 6,
-        ManuallyClosed = 7,
-        Pending = None
+        ManuallyClosed = 7
     }
 
     /// <summary>
@@ -219,14 +218,7 @@ namespace ZALDETIA.CommonLibrary.Scheduling
     {
         CurrentSchedule,
         CurrentScheduleAndChildSchedules,
-        AllAssembliesInWorkOrder,
-        // Named by 135: the start date change's options (1 to 3 in the scheduler's setting).
-        WorkOrderView = CurrentSchedule,
-        ActiveApMsAndDescendants = CurrentScheduleAndChildSchedules,
-        ActiveApMsInWorkOrder = AllAssembliesInWorkOrder,
-        // Named by 135's main control: the child assemblies moved by the days changed, the work orders' assemblies.
-        Independent = CurrentScheduleAndChildSchedules,
-        WorkOrder = AllAssembliesInWorkOrder
+        AllAssembliesInWorkOrder
     }
 		/// <summary>
 		/// Declaration order sets the implicit numbers, so append new members rather than
@@ -250,8 +242,7 @@ namespace ZALDETIA.CommonLibrary.Scheduling
         None,
         Allow,
         Required,
-        // Named by 189 (the work order manager): asked for, and required once given.
-        Optional = Allow,
+        // Named by 189 (the work order manager): required once given.
         OptionallyRequired = 3
     }
     /// <summary>

@@ -294,7 +294,7 @@ namespace ZALDETIA.HelperClasses
                 foreach (int brand in brands)
                 {
                     AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(
-                        findAndReplace ? OperationType.GlobalChangePromptRead : OperationType.GlobalChangeQuick, true,
+                        findAndReplace ? OperationType.GlobalChangesFindAndReplaceUsed : OperationType.GlobalChangesUsed, true,
                         ConfiguratorTypes.None, null, false, string.Empty, brand);
                 }
             }

@@ -481,7 +481,7 @@ namespace ZALDETIA.HelperClasses
                 var licenseID = 0;
                 // Only a dealer context looks up a service licence; every other context prices
                 // with licence ID 0.
-                if (appObject.User.UserContext == UserContexts.Dealer)
+                if (appObject.User.UserContext == UserContexts.DCP)
                 {
                     licenseID = appObject.DataAccess.GetLicenseIDForClient(quote.ClientID, LicensedModules.Service.ToString());
                 }
@@ -877,7 +877,7 @@ namespace ZALDETIA.HelperClasses
             if (quote.FirstOrderDate != DateTime.MinValue && !appObject.AppConfig.CanDeleteLinesAfterOrdering && !appObject.User.ValidateSecurity("CanEditHeldOrders"))
             {
                 //See if this is a brand new line which can be deleted after an order
-                if (li == null || li.ConfiguratorType != ConfiguratorTypes.Service || li.UserContext != UserContexts.Dealer)
+                if (li == null || li.ConfiguratorType != ConfiguratorTypes.Service || li.UserContext != UserContexts.DCP)
                 {
                     // newLineItemMasters must not be null once this branch is reached.
                     if (!newLineItemMasters.Contains(lim.LineItemMasterID))

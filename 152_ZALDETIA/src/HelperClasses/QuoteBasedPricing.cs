@@ -313,7 +313,7 @@ namespace ZALDETIA.HelperClasses
 							}
 							else 
 							{
-								if (oRange.setupChargeDiscount.DiscountType == SetupChargeDiscountTypes.DiscountCode)
+								if (oRange.setupChargeDiscount.DiscountType == SetupChargeDiscountTypes.FromDiscountCode)
 								{
 									double retval = GetDiscount(appObject.DataAccess.GetDiscountsForClient(quote.ClientID, discountDate), 
 																oRange.setupChargeDiscount);
@@ -325,7 +325,7 @@ namespace ZALDETIA.HelperClasses
 										oData.DealerPrice = oData.ListPrice * retval;
 									}
 								}
-								else if (oRange.setupChargeDiscount.DiscountType == SetupChargeDiscountTypes.AutomaticallyCalculated)
+								else if (oRange.setupChargeDiscount.DiscountType == SetupChargeDiscountTypes.CalculatedFromLine)
 								{
 									double dDiscount = 0;
 									double dDealerTotal = 0;
@@ -361,7 +361,7 @@ namespace ZALDETIA.HelperClasses
 							}
 							else
 							{
-								if (oRange.setupChargeDiscount.DiscountType == SetupChargeDiscountTypes.DiscountCode)
+								if (oRange.setupChargeDiscount.DiscountType == SetupChargeDiscountTypes.FromDiscountCode)
 								{
 									double dDealerTotal = 0;
 									double retval = GetDiscount(appObject.DataAccess.GetDiscountsForClient(quote.ClientID, discountDate), 
@@ -369,7 +369,7 @@ namespace ZALDETIA.HelperClasses
 									dDealerTotal = dDealerTotal + oData.ListPrice - (oData.ListPrice * retval) * (oData.QtyValue);
 									oData.DealerPrice = dDealerTotal;							 
 								}
-								else if (oRange.setupChargeDiscount.DiscountType == SetupChargeDiscountTypes.AutomaticallyCalculated)
+								else if (oRange.setupChargeDiscount.DiscountType == SetupChargeDiscountTypes.CalculatedFromLine)
 								{
 									double dDealerTotal = 0;
 									foreach (LineItemData oLineItem in oData.LineItems) 

@@ -708,11 +708,11 @@ namespace ZALDETIA.GlobalChanges
             {
                 if (Convert.ToBoolean(comboBoxTaxExempt.SelectedItem))
                 {
-                    oPriceChanges.CustomerIsTaxable = TaxExemptChanges.Exempt;
+                    oPriceChanges.CustomerIsTaxable = TaxExemptChanges.No;
                 }
                 else
                 {
-                    oPriceChanges.CustomerIsTaxable = TaxExemptChanges.Taxable;
+                    oPriceChanges.CustomerIsTaxable = TaxExemptChanges.Yes;
                 }
             }
 
@@ -720,11 +720,11 @@ namespace ZALDETIA.GlobalChanges
             {
                 if (Convert.ToBoolean(comboBoxTaxExemptDealer.SelectedItem))
                 {
-                    oPriceChanges.DealerIsTaxable = TaxExemptChanges.Exempt;
+                    oPriceChanges.DealerIsTaxable = TaxExemptChanges.No;
                 }
                 else
                 {
-                    oPriceChanges.DealerIsTaxable = TaxExemptChanges.Taxable;
+                    oPriceChanges.DealerIsTaxable = TaxExemptChanges.Yes;
                 }
             }
 

@@ -547,8 +547,8 @@ namespace ZALDETIA.QuotePreferences
 
             if (oTaxCode != null)
             {
-                m_dTax1 = oTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax1);
-                m_dTax2 = oTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.Tax2);
+                m_dTax1 = oTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupOne);
+                m_dTax2 = oTaxCode.GetTotalTaxForGroup(ClientTaxCodeGroups.GroupTwo);
             }
 
             txtTax1.Text = m_dTax1.ToString();

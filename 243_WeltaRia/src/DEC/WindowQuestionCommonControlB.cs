@@ -2147,7 +2147,7 @@ namespace WeltaRia.DEC
                     appProp.Type = PropAttributeType.List;
 
                     // Get stop type for grille question (data does not exist in physical question)
-                    CommonLibrary.StopTypeEnum stopType = CommonLibrary.StopTypeEnum.NoStop;
+                    CommonLibrary.StopTypeEnum stopType = CommonLibrary.StopTypeEnum.None;
                     if (lSourceNotNull)
                     {
                         // The grille type's stop type is the strictest one found across all
@@ -2248,7 +2248,7 @@ namespace WeltaRia.DEC
                     appProp.Type = PropAttributeType.List;
 
                     // Get stop type for grille question (data does not exist in physical question)
-                    CommonLibrary.StopTypeEnum stopType = CommonLibrary.StopTypeEnum.NoStop;
+                    CommonLibrary.StopTypeEnum stopType = CommonLibrary.StopTypeEnum.None;
                     if (lSourceNotNull)
                     {
                         for (int i = 0; i < lSourceWindows.Count; ++i)

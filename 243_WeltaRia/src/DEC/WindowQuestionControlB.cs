@@ -950,7 +950,7 @@ namespace WeltaRia.DEC
             oWSQT.oWS = WS;
             oPAI.Tag = oWSQT;
             oPAI.Locked = Locked;
-            oPAI.BackGroundColor = WeltaRia.CommonFunctions.GetBackgroundColorForStopType(ZALDETIA.CommonLibrary.StopTypeEnum.normal, WG.ParadigmPlusAppConfig.UseGrayBackgroundForLockedFields && oPAI.Locked);
+            oPAI.BackGroundColor = WeltaRia.CommonFunctions.GetBackgroundColorForStopType(ZALDETIA.CommonLibrary.StopTypeEnum.None, WG.ParadigmPlusAppConfig.UseGrayBackgroundForLockedFields && oPAI.Locked);
             ParentSection.AttributePropItems.Add(oPAI);
         }
 
@@ -1739,7 +1739,7 @@ namespace WeltaRia.DEC
                     oPAI = new PropAttributeItem("Grille Type", s);
                 }
                 oPAI.Type = PropAttributeType.List;
-                oPAI.BackGroundColor = WeltaRia.CommonFunctions.GetBackgroundColorForStopType(oW != null && oW.GrilleQuestionGroup != null ? oW.GrilleQuestionGroup.GrilleTypeQuestion.StopType : ZALDETIA.CommonLibrary.StopTypeEnum.normal, oWG.ParadigmPlusAppConfig.UseGrayBackgroundForLockedFields && oPAI.Locked);
+                oPAI.BackGroundColor = WeltaRia.CommonFunctions.GetBackgroundColorForStopType(oW != null && oW.GrilleQuestionGroup != null ? oW.GrilleQuestionGroup.GrilleTypeQuestion.StopType : ZALDETIA.CommonLibrary.StopTypeEnum.None, oWG.ParadigmPlusAppConfig.UseGrayBackgroundForLockedFields && oPAI.Locked);
                 // Each visible grille app overwrites the item ID, so the item ends up with the ID
                 // of the last visible app, or a default ID when none is visible.
                 foreach (AGrilleApp oGA in oW.AllGrilleApps)
@@ -1820,7 +1820,7 @@ namespace WeltaRia.DEC
                     oPAI.BackGroundColor = System.Drawing.Color.SkyBlue;
                 }
 
-                oPAI.BackGroundColor = WeltaRia.CommonFunctions.GetBackgroundColorForStopType(oW != null && oW.GrilleQuestionGroup != null ? oW.GrilleQuestionGroup.GrillePatternQuestion.StopType : ZALDETIA.CommonLibrary.StopTypeEnum.normal, oWG.ParadigmPlusAppConfig.UseGrayBackgroundForLockedFields && oPAI.Locked);
+                oPAI.BackGroundColor = WeltaRia.CommonFunctions.GetBackgroundColorForStopType(oW != null && oW.GrilleQuestionGroup != null ? oW.GrilleQuestionGroup.GrillePatternQuestion.StopType : ZALDETIA.CommonLibrary.StopTypeEnum.None, oWG.ParadigmPlusAppConfig.UseGrayBackgroundForLockedFields && oPAI.Locked);
                 foreach (AGrillePattern oGP in oW.AllGrillePatterns)
                 {
                     if (oGP.Visible)

@@ -2270,7 +2270,7 @@ namespace ZALDETIA.ApplicationObject
                 if ( this.RemoteDataAccessSQL.CatalogVersionFilteringRulesEnabled )
                 {
                     m_oCurrentBrandVersionFilterRules = this.RemoteDataAccessSQL.GetBrandVersionFilteringRulesByClientIntegrationID(this.CustomerIntegrationStoreNumber, 
-                                                                                   VersionType.BrandCatalog);
+                                                                                   VersionType.Catalog);
 
                     System.Guid configuratorID = this.LocalDataAccess.GetConfiguratorID(ConfiguratorTypes.WindowAndDoor);
 
@@ -2327,7 +2327,7 @@ namespace ZALDETIA.ApplicationObject
                     //NOTE: centralized product filtering does not yet have the version installed locally check;
                     m_oCurrentCentralizedProductFilterVersionRules = this.RemoteDataAccessSQL.GetBrandVersionFilteringRulesByClientIntegrationID(
                                                                                         this.CustomerIntegrationStoreNumber,
-                                                                                        VersionType.CentralizedProductFiltering);
+                                                                                        VersionType.CentralizedProductFilterVersion);
                 }
             }
         }
@@ -2337,7 +2337,7 @@ namespace ZALDETIA.ApplicationObject
             CustomerPriceItemList applicablePromotions = new CustomerPriceItemList();
             // For a tiered promotion, the result holds the non-promotional per- or
             // all-manufacturer tier items of the same brand plus the tiered promotion itself.
-            // Otherwise every item without the full LineItemMaster_Tiered bit set is kept.
+            // Otherwise every item without the full Tiered bit set is kept.
             if (tieredPromotion != null)
             {
                 //if the promotion was the tiered promotion, we need to 
@@ -2361,9 +2361,9 @@ namespace ZALDETIA.ApplicationObject
             {
                 foreach (var promo in currentPromotionList)
                 {
-                    // The mask test needs all bits of LineItemMaster_Tiered, so an item that
+                    // The mask test needs all bits of Tiered, so an item that
                     // carries only some of them is still added.
-                    if ((promo.Type & CustomerPriceItem.Types.LineItemMaster_Tiered) != CustomerPriceItem.Types.LineItemMaster_Tiered )
+                    if ((promo.Type & CustomerPriceItem.Types.Tiered) != CustomerPriceItem.Types.Tiered )
                     {
                         //add any promotions that are not tiered
                         applicablePromotions.Add(promo);
@@ -2383,7 +2383,7 @@ namespace ZALDETIA.ApplicationObject
 		{
 			bool bTwoStep = false;
 			bool bTwoStepUser = false;
-			UserContexts userContext = UserContexts.None;
+			UserContexts userContext = UserContexts.NotApplicable;
 			// A missing line item master gives brand -1.
 			int brandID = LIM != null ? LIM.BrandID : -1;
 			if (this.oUO != null)
@@ -2425,7 +2425,7 @@ namespace ZALDETIA.ApplicationObject
 		{
 			bool bTwoStep = false;
 			bool bTwoStepUser = false;
-			UserContexts userContext = UserContexts.None;
+			UserContexts userContext = UserContexts.NotApplicable;
 			if (this.oUO != null)
 			{
 				// This overload reads LIM.DealerVendor, so LIM and its DealerVendor must not be
@@ -2618,7 +2618,7 @@ namespace ZALDETIA.ApplicationObject
 			}
 			
 			//then hit the server for info.
-			if (bAllow && (enums & WhenToEnableQuoteInstallable.ClientHasInstallers) == WhenToEnableQuoteInstallable.ClientHasInstallers)
+			if (bAllow && (enums & WhenToEnableQuoteInstallable.ClientHasInstaller) == WhenToEnableQuoteInstallable.ClientHasInstaller)
 			{
 				bAllow = this.oDataAccess.GetWhetherClientAssociatedWithInstaller(Quote.ClientID);
 			}
@@ -2723,7 +2723,7 @@ namespace ZALDETIA.ApplicationObject
             {
                 // Local data is preferred; the active data access is used only when no local store
                 // exists.
-                VersionFilterRuleList rules = (this.LocalDataAccess ?? this.DataAccess).GetBrandVersionFilteringRules(clientID, VersionType.BrandCatalog);
+                VersionFilterRuleList rules = (this.LocalDataAccess ?? this.DataAccess).GetBrandVersionFilteringRules(clientID, VersionType.Catalog);
                 latestBrandVersion = -1;
                 var rule = rules.Find(r => r.BrandID == brandID);
                 if (rule != null)
@@ -2881,8 +2881,8 @@ namespace ZALDETIA.ApplicationObject
 				{
 					if (pKCacheGrillesAppLimitHits > 0 || pKCacheGrillesAppLimitMisses > 0)
 					{
-						this.InsertPerformanceRecordOperationTotals(OperationType.PKCacheGrillesHit, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor, pKCacheGrillesAppLimitHits, true);
-						this.InsertPerformanceRecordOperationTotals(OperationType.PKCacheGrillesMiss, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor, pKCacheGrillesAppLimitMisses, true);
+						this.InsertPerformanceRecordOperationTotals(OperationType.PKCacheGrilleAppHit, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor, pKCacheGrillesAppLimitHits, true);
+						this.InsertPerformanceRecordOperationTotals(OperationType.PKCacheGrilleAppMiss, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor, pKCacheGrillesAppLimitMisses, true);
 					}
 				}
 				
@@ -2899,8 +2899,8 @@ namespace ZALDETIA.ApplicationObject
 				{
 					if (pKCacheWindowsLimitHits > 0 || pKCacheWindowsLimitMisses > 0)
 					{
-						this.InsertPerformanceRecordOperationTotals(OperationType.PKCacheWindowsHit, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor, pKCacheWindowsLimitHits, true);
-						this.InsertPerformanceRecordOperationTotals(OperationType.PKCacheWindowsMiss, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor, pKCacheWindowsLimitMisses, true);
+						this.InsertPerformanceRecordOperationTotals(OperationType.PKCacheWindowHit, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor, pKCacheWindowsLimitHits, true);
+						this.InsertPerformanceRecordOperationTotals(OperationType.PKCacheWindowMiss, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.WindowAndDoor, pKCacheWindowsLimitMisses, true);
 					}
 				}
 
@@ -3046,8 +3046,8 @@ namespace ZALDETIA.ApplicationObject
 					switch (Operation)
 					{
 						case PerformanceData.TimedInfoOperation.PPSLookup:
-						case PerformanceData.TimedInfoOperation.QuoteSave:
-						case PerformanceData.TimedInfoOperation.Launch:
+						case PerformanceData.TimedInfoOperation.QuoteSaveProcessing:
+						case PerformanceData.TimedInfoOperation.ParadigmPlusOpen:
 						case PerformanceData.TimedInfoOperation.QuoteOpen:
 							bIsOnLine = !this.User.LocalMode;
 							break;

@@ -31,7 +31,7 @@ namespace ZALDETIA.LocalDataAccess
         public static DbConnection GetConnection(DataProviderType providerType)
         {
             #region ACCESS
-            if (providerType == DataProviderType.Access)
+            if (providerType == DataProviderType.OleDb)
             {
                 return new OleDbConnection();
             }
@@ -57,7 +57,7 @@ namespace ZALDETIA.LocalDataAccess
                 throw new NullReferenceException();
             if (Connection is System.Data.OleDb.OleDbConnection)
             {
-                return CommonLibrary.DataProviderType.Access;
+                return CommonLibrary.DataProviderType.OleDb;
             }
             else if (Connection is System.Data.SQLite.SQLiteConnection)
             {
@@ -75,7 +75,7 @@ namespace ZALDETIA.LocalDataAccess
                 throw new NullReferenceException();
             if (connection is System.Data.OleDb.OleDbConnection)
             {
-                return CommonLibrary.DataProviderType.Access;
+                return CommonLibrary.DataProviderType.OleDb;
             }
             else if (connection is System.Data.SQLite.SQLiteConnection)
             {
@@ -94,7 +94,7 @@ namespace ZALDETIA.LocalDataAccess
 
             if (cmd is System.Data.OleDb.OleDbCommand)
             {
-                return CommonLibrary.DataProviderType.Access;
+                return CommonLibrary.DataProviderType.OleDb;
             }
             else if (cmd is System.Data.SQLite.SQLiteCommand)
             {
@@ -108,7 +108,7 @@ namespace ZALDETIA.LocalDataAccess
         }
         public static DataProviderType GetDataProviderTypeFromDirectory(string directoryToSearch, string databaseName, out string databasePath)
         {
-            DataProviderType providerType = DataProviderType.Access;
+            DataProviderType providerType = DataProviderType.OleDb;
             databasePath = null;
             string directoryPath = new DirectoryInfo(directoryToSearch).FullName;
             if (File.Exists(Path.Combine(directoryPath, databaseName + "." + GetDbFileExtension(DataProviderType.SQLCE))))
@@ -121,10 +121,10 @@ namespace ZALDETIA.LocalDataAccess
                 databasePath = Path.Combine(directoryPath, databaseName + "." + GetDbFileExtension(DataProviderType.SQLite));
                 providerType = DataProviderType.SQLite;
             }
-            else if (File.Exists(Path.Combine(directoryPath, databaseName + "." + GetDbFileExtension(DataProviderType.Access))))
+            else if (File.Exists(Path.Combine(directoryPath, databaseName + "." + GetDbFileExtension(DataProviderType.OleDb))))
             {
-                databasePath = Path.Combine(directoryPath, databaseName + "." + GetDbFileExtension(DataProviderType.Access));
-                providerType = DataProviderType.Access;
+                databasePath = Path.Combine(directoryPath, databaseName + "." + GetDbFileExtension(DataProviderType.OleDb));
+                providerType = DataProviderType.OleDb;
             }
             return providerType;
         }
@@ -133,7 +133,7 @@ namespace ZALDETIA.LocalDataAccess
         {
             switch (providerType)
             {
-                case DataProviderType.Access:
+                case DataProviderType.OleDb:
                     return "<access-db-password>";
                 case DataProviderType.SQLCE:
                     return GetCenterpointLocalDBPasswordFromFile(Path.GetDirectoryName(dbLocation) + "\\" + Path.GetFileNameWithoutExtension(dbLocation) + ".dat");
@@ -147,7 +147,7 @@ namespace ZALDETIA.LocalDataAccess
         public static DbConnection GetConnection(DataProviderType providerType, string conn)
         {
             #region ACCESS
-            if (providerType == DataProviderType.Access)
+            if (providerType == DataProviderType.OleDb)
             {
                 return new OleDbConnection(conn);
             }
@@ -173,7 +173,7 @@ namespace ZALDETIA.LocalDataAccess
         public static DbCommand GetCommand(DataProviderType providerType)
         {
             #region ACCESS
-            if (providerType == DataProviderType.Access)
+            if (providerType == DataProviderType.OleDb)
             {
                 return new OleDbCommand();
             }
@@ -200,7 +200,7 @@ namespace ZALDETIA.LocalDataAccess
         public static DbCommand GetCommand(DataProviderType providerType, string sSQL, System.Data.IDbConnection conn)
         {
             #region ACCESS
-            if (providerType == DataProviderType.Access)
+            if (providerType == DataProviderType.OleDb)
             {
                 return new OleDbCommand(sSQL, (OleDbConnection)conn);
             }
@@ -228,7 +228,7 @@ namespace ZALDETIA.LocalDataAccess
         public static DbCommand GetCommand(DataProviderType providerType, string sSQL, System.Data.IDbConnection conn, System.Data.IDbTransaction trans)
         {
             #region ACCESS
-            if (providerType == DataProviderType.Access)
+            if (providerType == DataProviderType.OleDb)
             {
                 return new OleDbCommand(sSQL, (OleDbConnection)conn, (OleDbTransaction)trans);
             }
@@ -252,7 +252,7 @@ namespace ZALDETIA.LocalDataAccess
         public static DbDataAdapter GetDataAdapter(DataProviderType providerType)
         {
             #region ACCESS
-            if (providerType == DataProviderType.Access)
+            if (providerType == DataProviderType.OleDb)
             {
                 return new OleDbDataAdapter();
             }
@@ -278,7 +278,7 @@ namespace ZALDETIA.LocalDataAccess
         public static DbDataAdapter GetDataAdapter(DataProviderType providerType, IDbCommand comm)
         {
             #region ACCESS
-            if (providerType == DataProviderType.Access)
+            if (providerType == DataProviderType.OleDb)
             {
                 return new OleDbDataAdapter((OleDbCommand)comm);
             }
@@ -309,7 +309,7 @@ namespace ZALDETIA.LocalDataAccess
                 case ".db3":
                     return DataProviderType.SQLite;
                 case ".mdb":
-                    return DataProviderType.Access;
+                    return DataProviderType.OleDb;
             }
             #endregion        
             return DataProviderType.SQLCE;
@@ -324,7 +324,7 @@ namespace ZALDETIA.LocalDataAccess
         {
             switch (providerType)
             {
-                case DataProviderType.Access:
+                case DataProviderType.OleDb:
                     return "mdb";
                 case DataProviderType.SQLite:
                     return "db3";
@@ -338,7 +338,7 @@ namespace ZALDETIA.LocalDataAccess
         public static string GetConnectionString(DataProviderType providerType, string Path, string dbPassword)
         {
             #region ACCESS
-            if (providerType == DataProviderType.Access)
+            if (providerType == DataProviderType.OleDb)
             {
                 if ((dbPassword != null) && (dbPassword.Length > 0))
                     return "Provider=Microsoft.Jet.OLEDB.4.0;Jet OLEDB:Database Password=" + dbPassword + ";Data Source=" + Path + ";";
@@ -379,7 +379,7 @@ namespace ZALDETIA.LocalDataAccess
         {
             switch (providerType)
             {
-                case DataProviderType.Access:
+                case DataProviderType.OleDb:
                     return "#" + date + "#";
                 case DataProviderType.SQLite:
                 case DataProviderType.SQLCE:
@@ -399,7 +399,7 @@ namespace ZALDETIA.LocalDataAccess
         {
             switch (providerType)
             {
-                case DataProviderType.Access:
+                case DataProviderType.OleDb:
                     return "{guid {" + Guid.ToString() + "}}";
                 case DataProviderType.SQLite:
                 case DataProviderType.SQLCE:
@@ -412,7 +412,7 @@ namespace ZALDETIA.LocalDataAccess
         public static DbParameter GetParameter(DataProviderType providerType)
         {
             #region ACCESS
-            if (providerType == DataProviderType.Access)
+            if (providerType == DataProviderType.OleDb)
             {
                 return new OleDbParameter();
             }
@@ -435,7 +435,7 @@ namespace ZALDETIA.LocalDataAccess
         public static DbParameter GetParameter(DataProviderType providerType, string parameterName)
         {
             #region ACCESS
-            if (providerType == DataProviderType.Access)
+            if (providerType == DataProviderType.OleDb)
             {
                 return new OleDbParameter() { ParameterName = parameterName };
             }
@@ -471,7 +471,7 @@ namespace ZALDETIA.LocalDataAccess
         public static DbParameter GetParameterWithSourceColumn(DataProviderType providerType, string parameterName, string sourceColumn)
         {
             #region ACCESS
-            if (providerType == DataProviderType.Access)
+            if (providerType == DataProviderType.OleDb)
             {
                 return new OleDbParameter() { ParameterName = parameterName, SourceColumn = sourceColumn };
             }
@@ -494,7 +494,7 @@ namespace ZALDETIA.LocalDataAccess
         public static DbParameter GetParameter(DataProviderType providerType, string Name, Type Type, object Value)
         {
             #region ACCESS
-            if (providerType == DataProviderType.Access)
+            if (providerType == DataProviderType.OleDb)
             {
                 return new OleDbParameter(Name, TranslateType(Type)) { Value = Value };
             }
@@ -605,7 +605,7 @@ namespace ZALDETIA.LocalDataAccess
         public static DbParameter GetParameter(DataProviderType providerType, string Name, object Value)
         {
             #region ACCESS
-            if (providerType == DataProviderType.Access)
+            if (providerType == DataProviderType.OleDb)
             {
                 return new OleDbParameter(Name, Value);
             }
@@ -630,7 +630,7 @@ namespace ZALDETIA.LocalDataAccess
         public static DbCommandBuilder BuildCommand(DataProviderType providerType, IDbDataAdapter DataAdapter)
         {
             #region ACCESS
-            if (providerType == DataProviderType.Access)
+            if (providerType == DataProviderType.OleDb)
             {
                 return new OleDbCommandBuilder((OleDbDataAdapter)DataAdapter);
             }
@@ -648,7 +648,7 @@ namespace ZALDETIA.LocalDataAccess
         public static DbCommandBuilder BuildCommand(DataProviderType providerType, DbDataAdapter DataAdapter)
         {
             #region ACCESS
-            if (providerType == DataProviderType.Access)
+            if (providerType == DataProviderType.OleDb)
             {
                 return new OleDbCommandBuilder((OleDbDataAdapter)DataAdapter);
             }
@@ -665,13 +665,13 @@ namespace ZALDETIA.LocalDataAccess
         }
         public static Guid GetGUID(DataProviderType? providerType, object GUID)
         {
-            if (providerType != null && (providerType == DataProviderType.Access || providerType == DataProviderType.SQLCE))
+            if (providerType != null && (providerType == DataProviderType.OleDb || providerType == DataProviderType.SQLCE))
                 return (Guid)GUID;
             return new Guid(GUID.ToString());
         }
         public static int Getint(DataProviderType providerType, object num)
         {
-            if (providerType == DataProviderType.Access || providerType == DataProviderType.SQLCE)
+            if (providerType == DataProviderType.OleDb || providerType == DataProviderType.SQLCE)
                 return (int)num;
             return Convert.ToInt32(num);
         }
@@ -765,7 +765,7 @@ namespace ZALDETIA.LocalDataAccess
             compactErrorMessage = string.Empty;
             switch (providerType)
             {
-                case DataProviderType.Access:
+                case DataProviderType.OleDb:
                     CompactJETDatabase(DatabaseFullPath, out compactErrorMessage);
                     break;
                 case DataProviderType.SQLCE:
@@ -831,7 +831,7 @@ namespace ZALDETIA.LocalDataAccess
         {
             switch (providerType)
             {
-                case DataProviderType.Access:
+                case DataProviderType.OleDb:
                     return GetAccessSchema(conn);
                 case DataProviderType.SQLCE:
                     return GetSQLCESchema(conn);
@@ -844,7 +844,7 @@ namespace ZALDETIA.LocalDataAccess
         {
             switch (providerType)
             {
-                case DataProviderType.Access:
+                case DataProviderType.OleDb:
                     return GetAccessTableSchema(conn, tableName);
                 case DataProviderType.SQLCE:
                     return GetSQLCETableSchema(conn, tableName);
@@ -937,7 +937,7 @@ namespace ZALDETIA.LocalDataAccess
             DataTable schemaTable;
             switch (providerType)
             {
-                case DataProviderType.Access:
+                case DataProviderType.OleDb:
                     using (OleDbConnection oleconn = new OleDbConnection(conn))
                     {
                         oleconn.Open();

@@ -222,7 +222,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
 
                     // The hard-stop icon goes only on units that are unlocked and have a hard stop
                     // type.
-                    if (!subquestion.IsLocked && subquestion.StopType == StopTypeEnum.Hard)
+                    if (!subquestion.IsLocked && subquestion.StopType == StopTypeEnum.HardStop)
                     {
                         unitSelectionImage.AddIcon(ImageTypes.HardStop, null);
                     }

@@ -119,7 +119,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
 
             // Hidden rather than Collapsed, so the icon column keeps its width whether or not the
             // marker shows.
-            if (!_currentQuestion.IsLocked && _currentQuestion.StopType == ZALDETIA.CommonLibrary.StopTypeEnum.Hard)
+            if (!_currentQuestion.IsLocked && _currentQuestion.StopType == ZALDETIA.CommonLibrary.StopTypeEnum.HardStop)
             {
                 imageHardStop.Visibility = Visibility.Visible;
             }

@@ -160,7 +160,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
 
             // A locked question never shows the hard-stop marker. Hidden, unlike Collapsed, keeps
             // its space so rows stay aligned.
-            if (isUnlockedQuestion && _currentQuestion.StopType == ZALDETIA.CommonLibrary.StopTypeEnum.Hard)
+            if (isUnlockedQuestion && _currentQuestion.StopType == ZALDETIA.CommonLibrary.StopTypeEnum.HardStop)
             {
                 imageHardStop.Visibility = Visibility.Visible;                
             }

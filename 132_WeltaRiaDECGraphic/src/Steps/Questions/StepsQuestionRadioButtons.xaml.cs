@@ -103,7 +103,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
 
 
 
-            if (!_currentQuestion.IsLocked && _currentQuestion.StopType == ZALDETIA.CommonLibrary.StopTypeEnum.Hard)
+            if (!_currentQuestion.IsLocked && _currentQuestion.StopType == ZALDETIA.CommonLibrary.StopTypeEnum.HardStop)
             {
                 imageHardStop.Visibility = Visibility.Visible;
             }

@@ -127,7 +127,7 @@ namespace WeltaRia.DECGraphic.Steps.Questions
       }
       // The hard-stop marker is shown only for unlocked questions, since a locked question cannot
       // be answered anyway.
-      if (!question.IsLocked && question.StopType == StopTypeEnum.Hard)
+      if (!question.IsLocked && question.StopType == StopTypeEnum.HardStop)
       {
           imageHardStop.Visibility = Visibility.Visible;
       }

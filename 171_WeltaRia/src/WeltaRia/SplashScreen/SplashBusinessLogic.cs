@@ -359,7 +359,7 @@ namespace WeltaRia.SplashScreen
 
                 // The cast of -1 marks the record as not tied to any configurator type.
                 if (AddPerformanceDataStatic.AddPerformanceDataObject != null)
-                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(startTime, endTime, TimedInfoOperation.SplashScreenAuthentication, false, unchecked((ConfiguratorTypes)(-1)), false);
+                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(startTime, endTime, TimedInfoOperation.Authentication, false, unchecked((ConfiguratorTypes)(-1)), false);
 
                 switch (returnValue)
                 {
@@ -576,7 +576,7 @@ namespace WeltaRia.SplashScreen
                     DateTime endTime1 = System.DateTime.Now;
 
                     if (AddPerformanceDataStatic.AddPerformanceDataObject != null)
-                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(startTime1, endTime1, TimedInfoOperation.SplashScreenLocalSynchronization, false, unchecked((ConfiguratorTypes)(-1)), false);
+                        AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(startTime1, endTime1, TimedInfoOperation.LoginSync, false, unchecked((ConfiguratorTypes)(-1)), false);
 
                     // The machine ID is synchronised only for AdvancedPackage, and only after the
                     // user sync succeeded.

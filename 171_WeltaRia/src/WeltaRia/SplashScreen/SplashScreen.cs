@@ -112,7 +112,7 @@ namespace WeltaRia.SplashScreen {
                     // The fourth argument is false here and true in On_Login; that flag is the
                     // only thing that tells an automatic login apart from a manual one in the
                     // timing record.
-                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.SystemLoginTime, false, ZALDETIA.CommonLibrary.ConfiguratorTypes.SystemLogin, false);
+                    AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.Login, false, ZALDETIA.CommonLibrary.ConfiguratorTypes.SystemLogin, false);
                 }
             }
         }
@@ -718,7 +718,7 @@ namespace WeltaRia.SplashScreen {
             // If the logger exists then write out the startup time
             if (AddPerformanceDataStatic.AddPerformanceDataObject != null)
             {
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.SystemLoginTime, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.SystemLogin, false);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordTimed(dtStart, dtEnd, TimedInfoOperation.Login, true, ZALDETIA.CommonLibrary.ConfiguratorTypes.SystemLogin, false);
             }
         }
         /// <summary>

@@ -8,8 +8,6 @@ namespace ZALDETIA.CommonLibrary
         LineItemPriceMods,
         LineItemCustomerPriceMods,
         MD5Hash,
-        LineItemPriceModsPhase1 = LineItemPriceMods,
-        LineItemCustomerPriceModsPhase1 = LineItemCustomerPriceMods,
         CheckpointZeroThousandth = 5,
         LineItemCustomerPriceModString = 6,
         LineItemData = 7,
@@ -19,7 +17,5 @@ namespace ZALDETIA.CommonLibrary
         LineItemPromotions = 11,
         LineItemTableSchemaVersion2Optional = 12,
         LineItemTableSchemaVersion2Required = 13,
-        LineItemCustomerPricingMods = LineItemCustomerPriceMods,
-        LineItemPricingMods = LineItemPriceMods,
     }
 }
