@@ -941,10 +941,10 @@ namespace WeltaRia.BusinessLogic
                         AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceRecordOperationTotals(OperationType.UsedStandardSizeRecommendationCB, true, ConfiguratorTypes.WindowAndDoor, 1, true);
                     }
                 }
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numAnswerClicks, OperationAverageType.ConfigureNumAnswerClicks, true, ConfiguratorTypes.WindowAndDoor, true, selectedBrandID);
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numNavClicks, OperationAverageType.ConfigureNumNavButtonClicks, true, ConfiguratorTypes.WindowAndDoor, true, selectedBrandID);
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numAnswerKeyStrokes, OperationAverageType.ConfigureNumAnswerKeystrokes, true, ConfiguratorTypes.WindowAndDoor, true, selectedBrandID);
-                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numNavKeyStrokes, OperationAverageType.ConfigureNumNavButtonKeystrokes, true, ConfiguratorTypes.WindowAndDoor, true, selectedBrandID);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numAnswerClicks, OperationAverageType.ClicksToAnswerQuestion, true, ConfiguratorTypes.WindowAndDoor, true, selectedBrandID);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numNavClicks, OperationAverageType.ClicksToNavigateConfigurator, true, ConfiguratorTypes.WindowAndDoor, true, selectedBrandID);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numAnswerKeyStrokes, OperationAverageType.KeyStrokesToAnswerQuestion, true, ConfiguratorTypes.WindowAndDoor, true, selectedBrandID);
+                AddPerformanceDataStatic.AddPerformanceDataObject.InsertPerformanceOperationAverage(numNavKeyStrokes, OperationAverageType.KeyStrokesToNavigateConfigurator, true, ConfiguratorTypes.WindowAndDoor, true, selectedBrandID);
             }
 
             if (completedInitialConfigurationMethod == InitialConfigurationMethods.GuidedANCProductSelection || completedInitialConfigurationMethod == InitialConfigurationMethods.PickedNomenclature)
