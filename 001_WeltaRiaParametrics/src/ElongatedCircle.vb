@@ -109,7 +109,7 @@ Public Class ElongatedCircle
 
             'The daylight opening layer is drawn clear, all other layers are filled.
             If bClearGlassDO Then
-                fill = Primes.PrimeFill.Clear
+                fill = Primes.PrimeFill.None
             Else
                 fill = Primes.PrimeFill.Fill
             End If

@@ -1029,7 +1029,7 @@ namespace WeltaRia
                                         DorroTo.RenderControl.Primes.PrimeContainer oNewPrimeContainer =
                                             new DorroTo.RenderControl.Primes.PrimeContainer();
                                         DorroTo.RenderControl.Primes.DrawRegion oNewDrawRegion =
-                                            new DorroTo.RenderControl.Primes.DrawRegion(DorroTo.RenderControl.Primes.PrimeFill.PrimeFill_0_SELECT_COLOR);
+                                            new DorroTo.RenderControl.Primes.DrawRegion(DorroTo.RenderControl.Primes.PrimeFill.None);
                                         foreach (ISegment oSeg in upperGrille)
                                         {
                                             oLayer.AddPrime(oSeg.GetDrawPrime());

@@ -2,9 +2,7 @@ namespace DorroTo.GroupGrid
 {
     public enum CellImageDisplayStyle
     {
-        Text, Image, ImageAndText,
-        // The names the view library's grid adapters (075) use: no image, the image in place of the text, over it.
-        None = Text, Full = Image, Replacement = Image, Overlay = ImageAndText
+        Text, Image, ImageAndText
     }
 
     /// <summary>

@@ -406,7 +406,7 @@ namespace WeltaRia
 
 			foreach(SelectedQuoteData oSQD in alSQD)
 			{
-				if(oSQD.Level == SelectedQuoteLevel.HEADERDATA)
+				if(oSQD.Level == SelectedQuoteLevel.Quote)
 				{
 					// DESIGN TAB TO HIDE
 					if(oSQD.DataFieldPanel.Height > HiddenDataHeight)
@@ -432,7 +432,7 @@ namespace WeltaRia
 						RecursiveControlEvent(ctlControl);
 					}
 				}
-				else if(oSQD.Level == SelectedQuoteLevel.LINE)
+				else if(oSQD.Level == SelectedQuoteLevel.LineItem)
 				{
 					// DESIGN COLUMN TO HIDE
 					foreach(DataGridViewColumn dcColumn in oSQD.cDataField)
@@ -1130,7 +1130,7 @@ namespace WeltaRia
                         dataGridViewLI.Rows[e.RowIndex].Cells[e.ColumnIndex].Selected = true;
 		            }
 		        }
-		        else if (sqd.Level == SelectedQuoteLevel.HEADERDATA)
+		        else if (sqd.Level == SelectedQuoteLevel.Quote)
 		        {
 		            // Put this off untill so the data has a ChangeCounter
 		            alTemp.Add(sqd);
@@ -1431,7 +1431,7 @@ namespace WeltaRia
 			// Quote-level header data is written last, after all lines.
 			foreach(SelectedQuoteData sqd in alSQD)
 			{
-				if(sqd.Level == SelectedQuoteLevel.HEADERDATA)
+				if(sqd.Level == SelectedQuoteLevel.Quote)
 				{
 					sqd.SaveData(oUnselQuote, oSelQuote);
 				}

@@ -280,7 +280,7 @@ namespace WeltaRia
                 if (message.MessageType == ErrorTypes.Warning)
                 {
                     buttons = FormViewMessage.FVMButtons.OKCancel;
-                    icon = FormViewMessage.FVMIcons.Exclamation;
+                    icon = FormViewMessage.FVMIcons.Warning;
                 }
 
                 using (FormViewMessage heightSensitiveMessageBox = new FormViewMessage(message.MessageText, caption, icon, buttons))

@@ -318,7 +318,7 @@ namespace WeltaRia.Parametrics
 
 			//check if there is any additional details to draw
 			oLC = new DorroTo.RenderControl.Primes.LayerContainer("Outside Of Frame");
-			oLC.AddPrime(DrawRectangleRegen(StartX, StartY, FrameWidth, FrameHeight, Color.White, 0, 0, DorroTo.RenderControl.Primes.PrimeFill.Empty));
+			oLC.AddPrime(DrawRectangleRegen(StartX, StartY, FrameWidth, FrameHeight, Color.White, 0, 0, DorroTo.RenderControl.Primes.PrimeFill.None));
 			oALLayers.Add(oLC);
 
 			oLC = new DorroTo.RenderControl.Primes.LayerContainer("Inside Of Frame");
@@ -335,7 +335,7 @@ namespace WeltaRia.Parametrics
 					tempwidth = StartX + FrameWidth - m_AL["Additional Detail " + i + " Side Offset"].f;
 					tempheight = StartY + FrameHeight - m_AL["Additional Detail " + i + " Head Offset"].f;
 
-					oLC.AddPrime(DrawRectangleRegen(p1x, p1y, tempwidth - p1x, tempheight - p1y, Color.White, 0, 0, DorroTo.RenderControl.Primes.PrimeFill.Empty));
+					oLC.AddPrime(DrawRectangleRegen(p1x, p1y, tempwidth - p1x, tempheight - p1y, Color.White, 0, 0, DorroTo.RenderControl.Primes.PrimeFill.None));
 					// The same layer container is added to oALLayers again on each detail, so the
 					// list can hold repeated references to it.
 					oALLayers.Add(oLC);
@@ -358,7 +358,7 @@ namespace WeltaRia.Parametrics
 					float detailWidth = doBotStartX[tempresult] + m_AL["Additional Detail " + i + " Side Offset"].f;
 					tempheight = doBotStartX[tempresult] + m_AL["Additional Detail " + i + " Head Offset"].f;
 
-					oLC.AddPrime(DrawRectangleRegen(detailX, p1y, detailWidth - detailX, tempheight - p1y, Color.White, 0, 0, DorroTo.RenderControl.Primes.PrimeFill.Empty));
+					oLC.AddPrime(DrawRectangleRegen(detailX, p1y, detailWidth - detailX, tempheight - p1y, Color.White, 0, 0, DorroTo.RenderControl.Primes.PrimeFill.None));
 
 					oALLayers.Add(oLC);
 
@@ -386,7 +386,7 @@ namespace WeltaRia.Parametrics
 			if (drawBOT)
 			{
 				oLC = new DorroTo.RenderControl.Primes.LayerContainer("Bottom Glass");
-				oLC.AddPrime(DrawRectangleRegen(GlassBotStartX[0], GlassBotStartY[0], GlassBotEndX[0] - GlassBotStartX[0], GlassBotEndY[0] - GlassBotStartY[0], Color.White, 0, 0, DorroTo.RenderControl.Primes.PrimeFill.Empty));
+				oLC.AddPrime(DrawRectangleRegen(GlassBotStartX[0], GlassBotStartY[0], GlassBotEndX[0] - GlassBotStartX[0], GlassBotEndY[0] - GlassBotStartY[0], Color.White, 0, 0, DorroTo.RenderControl.Primes.PrimeFill.None));
 
 				oALLayers.Add(oLC);
 			}
@@ -394,7 +394,7 @@ namespace WeltaRia.Parametrics
 			if (drawTOP)
 			{
 				oLC = new DorroTo.RenderControl.Primes.LayerContainer("Top Glass");
-				oLC.AddPrime(DrawRectangleRegen(GlassBotStartX[1], GlassBotStartY[1], GlassBotEndX[1] - GlassBotStartX[1], GlassBotEndY[1] - GlassBotStartY[1], Color.White, 0, 0, DorroTo.RenderControl.Primes.PrimeFill.Empty));
+				oLC.AddPrime(DrawRectangleRegen(GlassBotStartX[1], GlassBotStartY[1], GlassBotEndX[1] - GlassBotStartX[1], GlassBotEndY[1] - GlassBotStartY[1], Color.White, 0, 0, DorroTo.RenderControl.Primes.PrimeFill.None));
 				oALLayers.Add(oLC);
 			}
 
@@ -425,7 +425,7 @@ namespace WeltaRia.Parametrics
 
 				reg1 = new DorroTo.RenderControl.Primes.DrawRegion(DorroTo.RenderControl.Primes.PrimeFill.Positive); //Create the region
 
-				oLC.AddPrime(DrawRectangleRegen(doBotStartX[1], doBotStartY[1], doBotEndX[1] - doBotStartX[1], doBotEndY[1] - doBotStartY[1], Color.White, 0, 0, DorroTo.RenderControl.Primes.PrimeFill.Empty));
+				oLC.AddPrime(DrawRectangleRegen(doBotStartX[1], doBotStartY[1], doBotEndX[1] - doBotStartX[1], doBotEndY[1] - doBotStartY[1], Color.White, 0, 0, DorroTo.RenderControl.Primes.PrimeFill.None));
 
 				// H is the y value where the vertical sides of the upper opening meet the arch.
 				// The arch centre sits a radius plus the spacing below the opening's top. For

@@ -187,7 +187,7 @@ namespace WeltaRia.BusinessLogic
 
             VerifyWindowGroup(windowSet.DataAccess.CurrentBrandID, ref windowGroup, out NewWGCreated, originalEditGroup);
 
-            if (unitType == EUnitType.enProduct)
+            if (unitType == EUnitType.Standard)
             {
                 if (selectedStandard.standardType == StandardTypes.windowset)
                 {
@@ -569,7 +569,7 @@ namespace WeltaRia.BusinessLogic
             if (WGCreated)
                 NewWGCreated = WGCreated;
 
-            if (unitType == EUnitType.enProduct)
+            if (unitType == EUnitType.Standard)
             {
                 windowGroup.WindowSets.Add(windowSet);
                 string XML = qcDataAccess.GetWindowSetStandard(standardID);

@@ -2333,8 +2333,8 @@ namespace WeltaRia.BusinessLogic
             {
                 switch (question.QuestionClass)
                 {
-                    case BusinessLogic.QuestionClass.MullValueQuestion:
-                    case BusinessLogic.QuestionClass.MullCustomValueQuestion:
+                    case BusinessLogic.QuestionClass.MullValue:
+                    case BusinessLogic.QuestionClass.MullCustomValue:
                         if (firstQuestionSourceLimitation == null)
                         {
                             firstQuestionSourceLimitation = question;

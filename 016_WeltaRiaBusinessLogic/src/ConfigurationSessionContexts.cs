@@ -74,18 +74,7 @@ namespace WeltaRia.BusinessLogic
         Unit_View = 41,
         UsingXPress = 42,
         WrappingConfigurator = 43,
-        // 193's room editor: it opens a wall's window group, built with the room, for editing, as its other DEC forms do (Edit).
-        QuotingProducts = EditLine,
-        // Named by 059's window and door configurator (appended).
-        ConfigureLines = NewLine,
-        ConfigureLinesFromAssessment = BuildFromAssessment,
-        EditLines = EditLine,
         // Named by 132's steps configurator (appended).
-        Add = NewLine,
-        AddNewLine = NewLine,
-        Create = NewLine,
-        Initial = NewLine,
-        Edit = EditLine,
         EditQuote = QuoteLineEdit,
         Mull = MullUnit,
         SubconfigWrapping = Wrapping,

@@ -47,9 +47,7 @@ namespace WeltaRia.BusinessLogic
         WindowLevelAssessment = 35,
         // Named by 132's steps configurator (appended).
         DisplayingQandAForProductSelection = ProductSelection,
-        ChangeWorkflowProductSelection = ProductSelectionForChange,
         Subconfigurator = UnitConfigurator,
-        DisplayingQandAWithUnitDrawing = DEC,
         Configuration = ConfigurationMode,
         AddMullion = 36,
         DefaultAnswers = 37,

@@ -7,10 +7,6 @@ namespace WeltaRia.BusinessLogic
     {
         Standard,
         Custom,
-        // The business logic's name for a standard unit (its add applies the chosen standard).
-        enProduct = Standard,
-        // 059's warm start adds a window set as a custom unit.
-        CU = Custom,
         // Named by the configurator's screens (132).
         UnitTypeMonoCAD = 3,
         // 165's product selection form: a windowset added without its layout questions' dialog.
@@ -22,7 +18,6 @@ namespace WeltaRia.BusinessLogic
         // Named by 059's window and door configurator (appended).
         AssessmentItem = 8,
         None = 9,
-        StandardUnit = Standard,
         Structural = 10,
         // Named by 132's steps configurator (appended).
         DEC = 11

@@ -17,9 +17,6 @@ namespace WeltaRia.BusinessLogic
         FinishAndCopy,//finish and copy to create a new configuration based off the prexisting unit
         FinishAndNext, //Will Select the next non handled unit and enter the configurator for it
         // Named by the configurator's screens (132).
-        AcceptAndCopy = FinishAndCopy,
-        AcceptAndNew = FinishAndNew,
-        AcceptAndNext = FinishAndNext,
         Back = 4,
         CopyConfiguration = 5,
         FinishAndProcess = 6,
@@ -28,9 +25,6 @@ namespace WeltaRia.BusinessLogic
         // Named by 059's window and door configurator (appended).
         ValidateBOM = 9,
         // Named by 132's steps configurator (appended).
-        FinishAndCopyLine = FinishAndCopy,
-        FinishAndNewLine = FinishAndNew,
-        Normal = FinishAndExit,
         CancelModifications = 10,
         FinishAndSaveProject = 11
     }

@@ -6,9 +6,6 @@ namespace WeltaRia.BusinessLogic
         /// AnswerApplied is 0 and so is the default.
         /// </summary>
         AnswerApplied,
-        AnswerRejected,
-        // 165's MullControlB names them.
-        ValueChanged = AnswerApplied,
-        Revert = AnswerRejected
+        AnswerRejected
     }
 }

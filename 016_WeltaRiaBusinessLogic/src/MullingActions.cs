@@ -19,11 +19,6 @@ namespace WeltaRia.BusinessLogic
         TryCopyWindowAndSingleMull = 7,
         TrySideBySideStacking = 8,
         TryStandardMulling = 9,
-        // 165's mulling options form's names: a new unit, removing a unit, a copy of the group's units or of one unit.
-        Mulling = AddUnit,
-        UnitRemoval = RemoveUnit,
-        MullingCombinedWithCopy = AddCopyOfUnit,
-        MullingCombinedWithCopyPartialSelection = AddCopyOfPartialUnit,
         // Named by 132's steps configurator (appended).
         CopyWindowAndMull = TryCopyWindowAndSingleMull,
         Clear = 10,

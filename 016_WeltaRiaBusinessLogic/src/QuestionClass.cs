@@ -126,8 +126,6 @@ namespace WeltaRia.BusinessLogic
         // Members the business logic names (appended).
         BaseProduct = 902,
         HorizontalProduct = 903,
-        MullCustomValueQuestion = MullCustomValue,
-        MullValueQuestion = MullValue,
         None = 906,
         ProductCategoryQuestion = 907,
         ProductNomenclature = 908,
@@ -190,7 +188,6 @@ namespace WeltaRia.BusinessLogic
         LayoutSizeRestrictions = 961,
         LegacyGrille = 962,
         MyFavorites = 963,
-        NomenclatureBrand = NonemclatureBrandFilter,
         NotSpecified = 965,
         OtherWindowDefinitionWrapping = 966,
         ProductSelection = 967,
@@ -213,8 +210,6 @@ namespace WeltaRia.BusinessLogic
         // Named by the configurator's screens (132).
         MullWidth = 984,
         MullHeight = 985,
-        CommentRoom = RoomComment,
-        SpecialOrder = IsSpecialOrder,
         // Named by 132's steps configurator (appended).
         ProductSelectionQuestion = ProductSelection,
         FavoritesQuestion = MyFavorites,

@@ -23,19 +23,11 @@ namespace WeltaRia.BusinessLogic
         TipToTipDisplayOnly,
         EndX,
         EndY,
-        // Named by the configurator's screens (132): the start position under its other names, the tip-to-tip
-        // entries and the component dimensions.
-        StartLeft = StartX,
-        StartLeftOverride = StartXOverRide,
-        StartTop = StartY,
-        StartTopOverride = StartYOverRide,
+        // Named by the configurator's screens (132): the tip-to-tip entries and the component dimensions.
         TTCleanDimension = 35,
         TTDirtyDimension = 36,
         TTDirtyDimDisplay = 37,
         ComponentDimensionDisplay = 38,
-        ComponentDimensionEntry = 39,
-        // Named by 059's window and door configurator (appended).
-        DimensionTip = TipToTipDimension,
-        DisplayOnlyTip = TipToTipDisplayOnly
+        ComponentDimensionEntry = 39
     }
 }

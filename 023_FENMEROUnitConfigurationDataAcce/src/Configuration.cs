@@ -28,9 +28,7 @@ namespace FENMERO.UnitConfigurationDataAccess
 			{
 				NotSpecified = 0,
 				Azure,
-				Disk,
-				// no blob store: the unit configurations stay in the SQL database
-				Sql = NotSpecified
+				Disk
 			}
 
 			public BlobConfiguration(ProviderTypes type, string location, string token, string key)

@@ -452,38 +452,7 @@ namespace DorroTo.PropControl
         SubCategory,
         DropDownCheckBox,
         Unknown,
-        StringType = EditText, TextBox = EditText,
-        Generic = EditText,
-        ptString = EditText,
-        ptList = DropList,
-        String = EditText, StringList = DropList,
-        // Members the business logic names (appended). The quote search's general text, its pick lists and the texts
-        // it offers to select from (or type) are the text, list and editable list editors.
-        General = EditText, PickList = DropList, TextSelect = DropDown,
-        // The searches' dates are the date range editor (the searches split its "from - to"), their numbers the text
-        // editor, their yes/no, enum and answer lists the list editor, and the client or user picked or typed the
-        // editable list; the quote preferences' choices are picked, their other questions picked or typed; the room
-        // configurator's, global changes' and attribute selection's answers are picked.
-        Combo = DropList, ComboPlus = DropDown, Date = DateTimeRange, DateTime = DateTimeRange, Integer = EditText,
-        List = DropList, PredefinedList = DropList, Item = DropDown, ComboBox = DropList,
-        // 165's property panels name them: a pick list, a list of checks, an editable list and a text box.
-        DropDownList = DropList, UIComboBox = DropList, BooleanList = DropDownCheckBox,
-        EditableList = DropDown, Text = EditText, UITextBox = EditText,
-        // Named by the older DEC controls (243).
-        Edit = EditText,
-        Static = StaticText,
-        // Named by the room configurator (193).
-        STRING = EditText, LIST = DropList,
-        Unspecified = Unknown,
-        // The older DEC controls (243): a row whose button they serve in ButtonClick, a value chosen through that button
-        // and shown beside it, a row that holds its nested category as Values[0], the grain's image list, a status line,
-        // a typed dimension.
-        Button = CustomA, ButtonBox = CustomA, Command = CustomA, ImageButton = CustomA,
-        EllipseButtonText = PictureList, StandardValue = PictureList,
-        ChildPropList = SubCategory, Heading = SubCategory,
-        DropDownListImage = DropDownImage,
-        Label = StaticText, StatusButton = StaticText,
-        Short_text = EditText
+        Unspecified = Unknown
     }
     public enum PropDataType
     {

@@ -415,7 +415,7 @@ Inherits Parametric
       If bCornerHeadDrawn Then
         fill = PrimeFill.DrawFill
       Else
-        fill = PrimeFill.DrawNoFill
+        fill = PrimeFill.None
       End If
 
 
@@ -546,7 +546,7 @@ Inherits Parametric
 
             .AddPrime(oDrawRegion)
           ElseIf bSillDrawn Then
-            oDrawRegion = New DrawRegion(PrimeFill.DrawNoFill)
+            oDrawRegion = New DrawRegion(PrimeFill.None)
             For Each oSegment In glass1.GlassSegments
               oDrawRegion.AddLine(oSegment.StartX, oSegment.StartY, oSegment.EndX, oSegment.EndY)
             Next

@@ -413,7 +413,7 @@ Public Class RightTriangle
             If DLOFlag Then
                 WorkFill = Primes.PrimeFill.Filled
             Else
-                WorkFill = Primes.PrimeFill.Open
+                WorkFill = Primes.PrimeFill.None
             End If
             oSubHoriz = New Primes.DrawRegion(WorkFill)
 
@@ -520,7 +520,7 @@ Public Class RightTriangle
                     Next
                     oPC.AddPrime(oSubHoriz)
                 ElseIf GlassFlag Then
-                    oSubHoriz = New Primes.DrawRegion(Primes.PrimeFill.Open)
+                    oSubHoriz = New Primes.DrawRegion(Primes.PrimeFill.None)
                     For Each LSHORT In DOG.GlassSegments
                         oSubHoriz.AddLine(LSHORT.StartX, LSHORT.StartY, LSHORT.EndX, LSHORT.EndY)
                     Next

@@ -223,10 +223,7 @@ namespace ZALDETIA.SchedulerNET
     {
         None,
         Prompt,
-        Force,
-        // Named by 135's main control.
-        AskUser = Prompt,
-        AlwaysCompleteAll = Force
+        Force
     }
 
     /// <summary>
@@ -403,13 +400,7 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>Here as well</summary>
         ReleaseMachineFilesBackground,
         /// <summary>Here as well</summary>
-        ReleasePaperworkBackground,
-        // Named by 135's release to WIP (its timers).
-        SavingPaperwork = ReleaseShowForm,
-        ReleasingToWIP = ReleaseAll,
-        RunBinLogic = ReleaseBinning,
-        UpdateMachineIntegration = ReleaseMachineFiles,
-        SavingPaperFormat = ReleasePaperwork
+        ReleasePaperworkBackground
     }
 
     /// <summary>What are the schedule views</summary>
@@ -432,14 +423,7 @@ namespace ZALDETIA.SchedulerNET
         Assembly = 1,
         /// <summary>Here as well</summary>
         ParentAssembly = 2,
-        // Named by 135's main control: its assembly (production) and work order (master) schedules, the preventive
-        // maintenance schedules, and no schedule.
-        AssemblySchedule = Assembly,
-        Assemblies = Assembly,
-        ScheduleProduction = Assembly,
-        ScheduleType = Assembly,
-        WorkOrderSchedule = WorkOrder,
-        ScheduleMaster = WorkOrder,
+        // Named by 135's main control: the preventive maintenance schedules, and no schedule.
         PreventiveMaintenance = 3,
         ScheduleNone = 4,
         Empty_Master_Schedule = ScheduleNone
@@ -488,11 +472,7 @@ namespace ZALDETIA.SchedulerNET
         /// <summary>
         /// Check the Shipment ShipDate
         /// </summary>
-        ShipmentShipDate = 1,
-        // Named by 135's main control.
-        PlannedShipDate = WorkOrderPlanShipDate,
-        // Named by 104's shipping control: a smart shipment's ship date, checked as a shipment's.
-        SmartShipment = ShipmentShipDate
+        ShipmentShipDate = 1
     }
 
     /// <summary>

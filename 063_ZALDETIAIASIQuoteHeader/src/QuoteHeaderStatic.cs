@@ -9,10 +9,7 @@ namespace ZALDETIA.IASIQuoteHeader
   public enum StandardQuoteHeaderFieldVisibilityOptions
   {
     VisibleOnly,
-    RespectVisibleToAllUsers,
-    // 123's names for the two: the field's Visible flag alone, or also shown to everyone (manufacturers aside).
-    AlwaysVisible = VisibleOnly,
-    OnlyWhenConfigNavVisible = RespectVisibleToAllUsers
+    RespectVisibleToAllUsers
   }
 
   public delegate void FieldDisplaySpecialHandling( BaseQuoteHeaderField Field, Control LabelControl, Control DataControl );

@@ -231,7 +231,7 @@ namespace WeltaRia
 
 				PropAttributeItem pai = new PropAttributeItem(nameID.Name, nameID.Value);
 
-				pai.Type = PropAttributeType.String;
+				pai.Type = PropAttributeType.EditText;
 				pai.ID = Guid.NewGuid();
 				// Common questions carry Guid.Empty in their tag and are matched by name alone in
 				// OnPropChanged.
@@ -253,7 +253,7 @@ namespace WeltaRia
 
 				PropAttributeItem greatclassname = new PropAttributeItem("Custom Unit Type", wcu.sCustomUnit);
 
-				greatclassname.Type = PropAttributeType.StringList;
+				greatclassname.Type = PropAttributeType.DropList;
 				// The unit-type row uses the window's own ID as its attribute ID, which is what
 				// OnPropChanged compares against WindowCustomUnit.ID.
 				greatclassname.ID = wcu.ID;
@@ -278,7 +278,7 @@ namespace WeltaRia
 
 						PropAttributeItem pai = new PropAttributeItem(nameID.Name, nameID.Value);
 
-						pai.Type = PropAttributeType.String;
+						pai.Type = PropAttributeType.EditText;
 						// Window question rows get a fresh attribute ID on each rebuild, so edits
 						// are matched through the tag's Name and window ID, never through pai.ID.
 						pai.ID = Guid.NewGuid();

@@ -336,14 +336,14 @@ namespace WeltaRia
             switch (eFillType)
             {
                 case GrilleBarFillType.FILLED:
-                    dr = new DrawRegion(PrimeFill.GrilleBarFill);
+                    dr = new DrawRegion(PrimeFill.Grille);
                     break;
                 case GrilleBarFillType.HOLLOW:
-                    dr = new DrawRegion(PrimeFill.nullBrush);
+                    dr = new DrawRegion(PrimeFill.None);
                     break;
                 case GrilleBarFillType.SOLIDHATCH:
                 default:
-                    dr = new DrawRegion(PrimeFill.GrilleBarSolidHatch);
+                    dr = new DrawRegion(PrimeFill.SolidGrille);
                     break;
             }
 
@@ -420,14 +420,14 @@ namespace WeltaRia
                 switch (eFillType)
                 {
                     case GrilleBarFillType.FILLED:
-                        dr = new DrawRegion(PrimeFill.GrilleBarFill);
+                        dr = new DrawRegion(PrimeFill.Grille);
                         break;
                     case GrilleBarFillType.HOLLOW:
-                        dr = new DrawRegion(PrimeFill.nullBrush);
+                        dr = new DrawRegion(PrimeFill.None);
                         break;
                     case GrilleBarFillType.SOLIDHATCH:
                     default:
-                        dr = new DrawRegion(PrimeFill.GrilleBarSolidHatch);
+                        dr = new DrawRegion(PrimeFill.SolidGrille);
                         break;
                 }
 
@@ -477,14 +477,14 @@ namespace WeltaRia
                 switch (eFillType)
                 {
                     case GrilleBarFillType.FILLED:
-                        dr = new DrawRegion(PrimeFill.GrilleBarFill);
+                        dr = new DrawRegion(PrimeFill.Grille);
                         break;
                     case GrilleBarFillType.HOLLOW:
-                        dr = new DrawRegion(PrimeFill.nullBrush);
+                        dr = new DrawRegion(PrimeFill.None);
                         break;
                     case GrilleBarFillType.SOLIDHATCH:
                     default:
-                        dr = new DrawRegion(PrimeFill.GrilleBarSolidHatch);
+                        dr = new DrawRegion(PrimeFill.SolidGrille);
                         break;
                 }
 

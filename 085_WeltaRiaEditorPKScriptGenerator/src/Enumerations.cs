@@ -258,8 +258,7 @@ namespace WeltaRiaEditor.PKScriptGenerator
         // Named by 147's BOM generator logic (appended).
         AddCustomValue, AppendStr, Decrease, Equal, Exit, Increase, Increment, Multiply, PrefixStr, Remove, RemoveGrilles,
         // Named by 188's rule builder (appended).
-        CustomFilterFunction, Evaluate, Exclude, Include,
-        DoNothing = None, NoAction = None
+        CustomFilterFunction, Evaluate, Exclude, Include
     }
 
     public enum ShapeGroups

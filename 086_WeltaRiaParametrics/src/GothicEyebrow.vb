@@ -271,7 +271,7 @@ Public Class GothicEyebrow
             ' Draw Outer Frame
             '************************************************************
             If bDaylightOpeningDrawn Then
-                oFrameOuter = New DrawRegion(Primes.PrimeFill.pfFalse)
+                oFrameOuter = New DrawRegion(Primes.PrimeFill.None)
             Else
                 oFrameOuter = New DrawRegion(Primes.PrimeFill.pfTrue)
             End If
@@ -438,7 +438,7 @@ Public Class GothicEyebrow
             ' as lines rebuilt from its segments.
             If sOpeningMode = "Double Hung" Then
                 If bDaylightOpeningDrawn Then
-                    oFrameOuter = New DrawRegion(Primes.PrimeFill.pfFalse)
+                    oFrameOuter = New DrawRegion(Primes.PrimeFill.None)
                     For Each oSegment In oDaylightOpening.DOSegments
                         oFrameOuter.AddLine(oSegment.StartX, oSegment.StartY, oSegment.EndX, oSegment.EndY)
                     Next oSegment

@@ -133,7 +133,7 @@ Public Class Octagon
             If bDO Then
                 pfFill = PrimeFill.FILLED
             Else
-                pfFill = PrimeFill.UNFILLED
+                pfFill = PrimeFill.None
             End If
             DrawR = New DrawRegion(pfFill)
 

@@ -3054,7 +3054,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                                 // Send Ship Date Communication
                                 if (oSelectedShipment.ShipDate != DateTime.MinValue && m_oConfig.SendShipDateCommunication)
                                 {
-                                    WorkOrderList affectedWorkOrders = m_oDataAccess.GetWorkOrdersWithChangedShipDate(workOrders, oSelectedShipment.ShipDate, (int)ShipDateCheckTypes.SmartShipment);
+                                    WorkOrderList affectedWorkOrders = m_oDataAccess.GetWorkOrdersWithChangedShipDate(workOrders, oSelectedShipment.ShipDate, (int)ShipDateCheckTypes.ShipmentShipDate);
                                     if (affectedWorkOrders.Count > 0)
                                     {
                                         //To add Communication Note we need to show another form to get the note.
@@ -3270,7 +3270,7 @@ namespace ZALDETIA.SchedulerNET.ShippingRevised
                                 {
                                     affectedWorkOrders.AddRange(group.WorkOrders);
                                 }
-                                WorkOrderList finalListOfAffectedWorkOrders = m_oDataAccess.GetWorkOrdersWithChangedShipDate(affectedWorkOrders, oSelectedShipment.ShipDate, (int)ShipDateCheckTypes.SmartShipment);
+                                WorkOrderList finalListOfAffectedWorkOrders = m_oDataAccess.GetWorkOrdersWithChangedShipDate(affectedWorkOrders, oSelectedShipment.ShipDate, (int)ShipDateCheckTypes.ShipmentShipDate);
                                 if (finalListOfAffectedWorkOrders.Count > 0)
                                 {
                                     //To add Communication Note we need to show another form to get the note.

@@ -159,7 +159,7 @@ Public Class DoubleHungEyebrow
             If bDrawingDO Then
                 enumFillType = PrimeFill.HatchPattern
             Else
-                enumFillType = PrimeFill.noFill
+                enumFillType = PrimeFill.None
             End If
 
             oDR = New DrawRegion(enumFillType)
@@ -338,7 +338,7 @@ Public Class DoubleHungEyebrow
 
                 '' add an extra layer with no fill to show the glass lite which looks better
                 'cant add the glass segments on the glass layer
-                oDR = New DrawRegion(PrimeFill.noFill)
+                oDR = New DrawRegion(PrimeFill.None)
                 For Each cGlassSeg In oGlass(0).GlassSegments
                     oDR.AddLine(cGlassSeg.StartX, cGlassSeg.StartY, cGlassSeg.EndX, cGlassSeg.EndY)
                 Next

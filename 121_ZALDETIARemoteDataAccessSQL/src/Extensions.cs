@@ -17,7 +17,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
                 case BlobStorageType.Disc:
                     return BlobConfiguration.ProviderTypes.Disk;
                 case BlobStorageType.Sql:
-                    return BlobConfiguration.ProviderTypes.Sql;
+                    // no blob store: the unit configurations stay in the SQL database
+                    return BlobConfiguration.ProviderTypes.NotSpecified;
                 default:
                     throw new NotImplementedException(string.Format("{0}", type));
             }

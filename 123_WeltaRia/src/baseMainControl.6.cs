@@ -352,46 +352,46 @@ namespace WeltaRia
                 iDealerClientType = (DealerClientType)iClientType;
             }
 
-            SetControlVisibility(REQUIRED_DATA_FIELD_CLIENTTAXCODE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
-            SetControlVisibility(REQUIRED_DATA_FIELD_COMPLETIONDATE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
-            SetControlVisibility(REQUIRED_DATA_FIELD_ORDERTYPE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.AlwaysVisible);
-            SetControlVisibility(REQUIRED_DATA_FIELD_BUSINESSSEGMENT, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.AlwaysVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_CREDITHOLD, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.AlwaysVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_DATEREQUESTED, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.AlwaysVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_DEPOSITRECEIVED, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_DISCOUNT, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_DROPNUMBER, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
-            SetControlVisibility(REQUIRED_DATA_FIELD_EXPANDABLEBITFIELD, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
-            SetControlVisibility(REQUIRED_DATA_FIELD_EXPANDABLEDATEFIELD, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
-            SetControlVisibility(REQUIRED_DATA_FIELD_EXPANDABLEFIELD, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.AlwaysVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_FOB, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_INSTALLATION, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.AlwaysVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_LEADTIME, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.AlwaysVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_LOADDATE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_ORDERCOMMENT, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.AlwaysVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_PRICINGTYPE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_PURCHASEORDER, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.AlwaysVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_RUSH, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_SALESPERSON, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_SALESTERMS, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_SHIPDATE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_SHIPPINGBRANCH, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_SHIPPINGMETHOD, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.AlwaysVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_SHIPPINGZONE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_SITEMEASUREMENT, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.AlwaysVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_SITEMEASUREMENTDATE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.AlwaysVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_ALTERNATEQUOTE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.AlwaysVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_RETENTIONBILLDATE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.AlwaysVisible);
-			SetControlVisibility(REQUIRED_DATA_FIELD_HELDITEMDELIVERYMETHOD, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.AlwaysVisible);
-            SetControlVisibility(REQUIRED_DATA_FIELD_PROMOTION, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.AlwaysVisible);
+            SetControlVisibility(REQUIRED_DATA_FIELD_CLIENTTAXCODE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
+            SetControlVisibility(REQUIRED_DATA_FIELD_COMPLETIONDATE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
+            SetControlVisibility(REQUIRED_DATA_FIELD_ORDERTYPE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.VisibleOnly);
+            SetControlVisibility(REQUIRED_DATA_FIELD_BUSINESSSEGMENT, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.VisibleOnly);
+			SetControlVisibility(REQUIRED_DATA_FIELD_CREDITHOLD, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.VisibleOnly);
+			SetControlVisibility(REQUIRED_DATA_FIELD_DATEREQUESTED, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.VisibleOnly);
+			SetControlVisibility(REQUIRED_DATA_FIELD_DEPOSITRECEIVED, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
+			SetControlVisibility(REQUIRED_DATA_FIELD_DISCOUNT, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
+			SetControlVisibility(REQUIRED_DATA_FIELD_DROPNUMBER, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
+            SetControlVisibility(REQUIRED_DATA_FIELD_EXPANDABLEBITFIELD, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
+            SetControlVisibility(REQUIRED_DATA_FIELD_EXPANDABLEDATEFIELD, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
+            SetControlVisibility(REQUIRED_DATA_FIELD_EXPANDABLEFIELD, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.VisibleOnly);
+			SetControlVisibility(REQUIRED_DATA_FIELD_FOB, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
+			SetControlVisibility(REQUIRED_DATA_FIELD_INSTALLATION, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.VisibleOnly);
+			SetControlVisibility(REQUIRED_DATA_FIELD_LEADTIME, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.VisibleOnly);
+			SetControlVisibility(REQUIRED_DATA_FIELD_LOADDATE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
+			SetControlVisibility(REQUIRED_DATA_FIELD_ORDERCOMMENT, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.VisibleOnly);
+			SetControlVisibility(REQUIRED_DATA_FIELD_PRICINGTYPE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
+			SetControlVisibility(REQUIRED_DATA_FIELD_PURCHASEORDER, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.VisibleOnly);
+			SetControlVisibility(REQUIRED_DATA_FIELD_RUSH, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
+			SetControlVisibility(REQUIRED_DATA_FIELD_SALESPERSON, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
+			SetControlVisibility(REQUIRED_DATA_FIELD_SALESTERMS, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
+			SetControlVisibility(REQUIRED_DATA_FIELD_SHIPDATE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
+			SetControlVisibility(REQUIRED_DATA_FIELD_SHIPPINGBRANCH, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
+			SetControlVisibility(REQUIRED_DATA_FIELD_SHIPPINGMETHOD, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.VisibleOnly);
+			SetControlVisibility(REQUIRED_DATA_FIELD_SHIPPINGZONE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
+			SetControlVisibility(REQUIRED_DATA_FIELD_SITEMEASUREMENT, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.VisibleOnly);
+			SetControlVisibility(REQUIRED_DATA_FIELD_SITEMEASUREMENTDATE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.VisibleOnly);
+			SetControlVisibility(REQUIRED_DATA_FIELD_ALTERNATEQUOTE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.VisibleOnly);
+			SetControlVisibility(REQUIRED_DATA_FIELD_RETENTIONBILLDATE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.VisibleOnly);
+			SetControlVisibility(REQUIRED_DATA_FIELD_HELDITEMDELIVERYMETHOD, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.VisibleOnly);
+            SetControlVisibility(REQUIRED_DATA_FIELD_PROMOTION, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.VisibleOnly);
             for (int i = 1; i <= m_icMaximumNumberOfConfigurableControls; i++)
             {
                 // Same two-digit naming as in EnableControls. No ContainsKey check is needed here
                 // because SetControlVisibility ignores names missing from ConfigValues.
                 var fieldName = "Configurable" + (i <= 9 ? "0" : "") + i;
-                SetControlVisibility(fieldName, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
+                SetControlVisibility(fieldName, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
             }
-            SetControlVisibility(REQUIRED_DATA_FIELD_QUOTE_EFFECTIVE_DATE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.OnlyWhenConfigNavVisible);
+            SetControlVisibility(REQUIRED_DATA_FIELD_QUOTE_EFFECTIVE_DATE, iDealerClientType, IASIQuoteHeader.StandardQuoteHeaderFieldVisibilityOptions.RespectVisibleToAllUsers);
 
             // Reordering runs last so it sees the ShowControlToUser values set above.
             ReOrderControls();

@@ -142,7 +142,7 @@ Public Class Parallelogram
             If bDaylightOpening = True Then
                 eFill = PrimeFill.DoubleHatch
             Else
-                eFill = PrimeFill.Clear
+                eFill = PrimeFill.None
             End If
             Dim oDR As New DrawRegion(eFill)
 

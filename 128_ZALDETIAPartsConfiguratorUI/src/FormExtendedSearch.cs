@@ -197,8 +197,8 @@ namespace ZALDETIA.PartsConfigurator.UI
                 var result = (PartSearchResult)listViewResults.SelectedItems[0].Tag;
                 m_iAcceptedPartID = result.ID;
                 m_iAdditionalDBID = result.AdditionalDatabaseID;
-                // Stock results map to StockParts and everything else to PartsDatabase.
-                PartType = result.Stock ? PartType.StockParts : PartType.PartsDatabase;
+                // Stock results map to Stock and everything else to NonStock.
+                PartType = result.Stock ? PartType.Stock : PartType.NonStock;
 
                 DialogResult = DialogResult.OK;
             }
@@ -232,7 +232,7 @@ namespace ZALDETIA.PartsConfigurator.UI
                 options.ClientID = (Guid)ClientID;
                 if (rbNonStock.Checked)
                 {
-                    options.StockOption = StockItemSearchOption.ExcludeStock;
+                    options.StockOption = StockItemSearchOption.NonStock;
                 }
                 else if (rbBoth.Checked)
                 {
@@ -242,7 +242,7 @@ namespace ZALDETIA.PartsConfigurator.UI
                 {
                     // This covers rbStock and any state where neither other button is checked. The
                     // designer checks rbStock by default.
-                    options.StockOption = StockItemSearchOption.OnlyStock;
+                    options.StockOption = StockItemSearchOption.Stock;
                 }
             }
 
@@ -341,7 +341,7 @@ namespace ZALDETIA.PartsConfigurator.UI
             var result = (PartSearchResult)listViewResults.SelectedItems[0].Tag;
             m_iAcceptedPartID = result.ID;
             m_iAdditionalDBID = result.AdditionalDatabaseID;
-            PartType = result.Stock ? PartType.StockParts : PartType.PartsDatabase;
+            PartType = result.Stock ? PartType.Stock : PartType.NonStock;
 
             DialogResult = DialogResult.OK;
         }

@@ -251,7 +251,7 @@ namespace ZALDETIA.PartsConfigurator.UI
             }
             if (m_ShowPartsBrowser)
             {
-                PartTreeNode browserNode = new PartTreeNode(PartTreeNodeType.PartsBrowser, 0);
+                PartTreeNode browserNode = new PartTreeNode(PartTreeNodeType.PartBrowserRoot, 0);
                 browserNode.Label = Strings.PartBrowser;
                 // Added after filtering, so the browser entry is never removed by product group.
                 rootNodes.Add(browserNode);
@@ -300,7 +300,7 @@ namespace ZALDETIA.PartsConfigurator.UI
                         treeNode.SelectedImageIndex = treeNode.ImageIndex;
                     }
                     break;
-                case PartTreeNodeType.PartsBrowser:
+                case PartTreeNodeType.PartBrowserRoot:
                     treeNode.ImageIndex = this.TreeIconImageList.Images.Count + 1;
                     treeNode.SelectedImageIndex = treeNode.ImageIndex;
                     break;
@@ -447,7 +447,7 @@ namespace ZALDETIA.PartsConfigurator.UI
                     case PartTreeNodeType.Part:
                         PartSelected(partNode.ID, partNode.AdditionalDatabaseID,partNode.StockItem, partNode.AssociatedProductGroups);
                         break;
-                    case PartTreeNodeType.CustomPart:
+                    case PartTreeNodeType.Custom:
                         OnCustomPartSelected(partNode.CustomPart);
                         break;
                 }

@@ -378,7 +378,7 @@ namespace WeltaRia.DECGraphic {
             var originalCursor = Mouse.OverrideCursor;
             Mouse.OverrideCursor = Cursors.Wait;
             try {
-                DoFinishAndNewOrNext(FinishTypes.AcceptAndNew);
+                DoFinishAndNewOrNext(FinishTypes.FinishAndNew);
             }
             finally {
                 Mouse.OverrideCursor = originalCursor;
@@ -389,7 +389,7 @@ namespace WeltaRia.DECGraphic {
             var originalCursor = Mouse.OverrideCursor;
             Mouse.OverrideCursor = Cursors.Wait;
             try {
-                DoFinishAndNewOrNext(FinishTypes.AcceptAndNext);
+                DoFinishAndNewOrNext(FinishTypes.FinishAndNext);
             }
             finally {
                 Mouse.OverrideCursor = originalCursor;
@@ -398,8 +398,8 @@ namespace WeltaRia.DECGraphic {
 
         /// <summary>
         /// The finish runs on the UI thread. After it, per-line state is cleared and the
-        /// configuration is re-initialised for the following line. AcceptAndNext keeps the current
-        /// context, while AcceptAndNew switches back to a new quote line.
+        /// configuration is re-initialised for the following line. FinishAndNext keeps the current
+        /// context, while FinishAndNew switches back to a new quote line.
         /// </summary>
         private void DoFinishAndNewOrNext(FinishTypes finishType) {
             // reset back to a single line mode, in case we are in any other mode
@@ -427,7 +427,7 @@ namespace WeltaRia.DECGraphic {
             _nomenclatureWindowGroup = null;
             AssessmentWindowGroup = null;
 
-            if (finishType == FinishTypes.AcceptAndNew) {
+            if (finishType == FinishTypes.FinishAndNew) {
                 Context = ConfigurationSessionContexts.Quote;
             }
 
@@ -464,7 +464,7 @@ namespace WeltaRia.DECGraphic {
             // reset back to a single line mode, in case we are in any other mode
             RevertControlClickMode();
             HandleSaveTextEntryWhenTryPerformAction(null);
-            if (!PassesFinishValidationChecks(FinishTypes.AcceptAndCopy)) {
+            if (!PassesFinishValidationChecks(FinishTypes.FinishAndCopy)) {
                 return;
             }
 
@@ -550,7 +550,7 @@ namespace WeltaRia.DECGraphic {
 
             // The finished line is the last entry in the output, because PerformUnitFinish always
             // appends it there on this path.
-            PerformUnitFinish(FinishTypes.AcceptAndCopy);
+            PerformUnitFinish(FinishTypes.FinishAndCopy);
 
             // The flag is set after the finish, so the next finish of the copy resets its PO
             // identity.

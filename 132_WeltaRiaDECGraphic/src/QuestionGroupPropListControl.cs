@@ -896,10 +896,10 @@ namespace WeltaRia.DECGraphic
                 case WindowSetQuestionEnum.TTCleanDimension: result = AnswerControlDataTypes.TipToTipDimension; break;
                 case WindowSetQuestionEnum.TTDirtyDimension: result = AnswerControlDataTypes.TipToTipDimension; break;
                 case WindowSetQuestionEnum.TTDirtyDimDisplay: result = AnswerControlDataTypes.TipToTipDimensionDisplay; break;
-                case WindowSetQuestionEnum.StartLeft: result = AnswerControlDataTypes.WSStartX; break;
-                case WindowSetQuestionEnum.StartLeftOverride: result = AnswerControlDataTypes.WSStartXOverRide; break;
-                case WindowSetQuestionEnum.StartTop: result = AnswerControlDataTypes.WSStartY; break;
-                case WindowSetQuestionEnum.StartTopOverride: result = AnswerControlDataTypes.WSStartYOverRide; break;
+                case WindowSetQuestionEnum.StartX: result = AnswerControlDataTypes.WSStartX; break;
+                case WindowSetQuestionEnum.StartXOverRide: result = AnswerControlDataTypes.WSStartXOverRide; break;
+                case WindowSetQuestionEnum.StartY: result = AnswerControlDataTypes.WSStartY; break;
+                case WindowSetQuestionEnum.StartYOverRide: result = AnswerControlDataTypes.WSStartYOverRide; break;
                 case WindowSetQuestionEnum.ComponentDimensionDisplay: break;
                 case WindowSetQuestionEnum.ComponentDimensionEntry: break;
             }

@@ -583,7 +583,7 @@ namespace WeltaRia.DECGraphic
             // starts empty.
             if (Configuration.WindowGroup.aMullWindowGroups.Count == 1)
             {
-                QuestionControlWPF condoQuestion = EnumerateQuestionsPrevious(null).FirstOrDefault(x => x.QuestionInfo.QuestionClass == QuestionClass.CommentRoom);
+                QuestionControlWPF condoQuestion = EnumerateQuestionsPrevious(null).FirstOrDefault(x => x.QuestionInfo.QuestionClass == QuestionClass.RoomComment);
                 if (condoQuestion != null)
                 {
                     currentCondos = condoQuestion.QuestionInfo.AnswerText;

@@ -340,7 +340,7 @@ namespace WeltaRia.DECGraphic
                 foreach (QuestionInformation oQuestionInfo in SectionInformation.SubQuestions)
                 {
                     QuestionControlWPF oQuestionControl = AddQuestionControlFromQuestionInfo(SectionUIControl, null, oQuestionInfo, Level);
-                    if (oQuestionInfo.QuestionClass == QuestionClass.SpecialOrder)
+                    if (oQuestionInfo.QuestionClass == QuestionClass.IsSpecialOrder)
                     {
                         // If more than one special order question exists, the last one built wins.
                         SpecialOrderQuestion = oQuestionControl;

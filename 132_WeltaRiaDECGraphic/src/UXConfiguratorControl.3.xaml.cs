@@ -585,7 +585,7 @@ namespace WeltaRia.DECGraphic
                                 answerControlToSelect = oCurrent;
                             }
 
-                            if (QuestionInformation.QuestionInfo.QuestionClass == WeltaRia.BusinessLogic.QuestionClass.NomenclatureBrand)
+                            if (QuestionInformation.QuestionInfo.QuestionClass == WeltaRia.BusinessLogic.QuestionClass.NonemclatureBrandFilter)
                             {
                                 this.SetNomenclatureBrandResultCount(QuestionInformation.QuestionInfo, oCurrent);
 

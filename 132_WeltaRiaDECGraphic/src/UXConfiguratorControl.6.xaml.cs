@@ -637,7 +637,7 @@ namespace WeltaRia.DECGraphic
         /// <summary>
         /// Applies a quick code to the current window group and, when it applied, enters DEC mode
         /// under the code's brand. Any exception goes to the parent form's error handler, and the
-        /// brand and DEC-mode step is then skipped unless the Success path had already been
+        /// brand and DEC-mode step is then skipped unless the OK path had already been
         /// reached.
         /// </summary>
         private void PerformQuickCode(QuickCode c)
@@ -653,20 +653,20 @@ namespace WeltaRia.DECGraphic
                 if (boolApplied)
                 {
                     // The group is stored whenever the business logic reports a change, even when
-                    // the result is not Success.
+                    // the result is not OK.
                     this.SetWindowGroup(windows, false);
                 }
 
                 switch (result)
                 {
-                    case PerformQuickCodeResult.Success:
+                    case PerformQuickCodeResult.OK:
                         boolAddedViewCode = true;
                         break;
-                    case PerformQuickCodeResult.InvalidCode:
+                    case PerformQuickCodeResult.InvalidQuickCode:
                         ZALDETIABox.Show(UIResourcesAccess.InvalidCode(), UIResourcesAccess.QuickCode());
                         boolAddedViewCode = false;
                         break;
-                    case PerformQuickCodeResult.LayoutQuestion:
+                    case PerformQuickCodeResult.NormalQuickCode:
                         // A layout code needs the layout resolved first; a null layout is reported
                         // as an invalid code.
                         AWindowset windowsLayout = this.AddFormBusinessLogic.ApplyLayoutQuestionsForNormalQuickCode(c, out addingStandard);

@@ -175,7 +175,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 						view2 = view;
 					if(view2 == null)
 					{
-						if(oScheduleTypes == ScheduleTypes.Assemblies)
+						if(oScheduleTypes == ScheduleTypes.Assembly)
 						{
 							view2 = AssemblyView.GenerateDefaultView(m_oConfig.UseFENMEROSchema);
 						}

@@ -37,11 +37,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
             {
                 // One timer per phase. Each one is stamped with the batch ID near the end of the
                 // method, after the batch ID has been looked up by name.
-                PerformanceData oPerSavePaperwork = new PerformanceData(PerformanceDataType.SavingPaperwork);
-                PerformanceData oPerReleaseToWIP = new PerformanceData(PerformanceDataType.ReleasingToWIP);
-                PerformanceData oPerRunBinLogic = new PerformanceData(PerformanceDataType.RunBinLogic);
-                PerformanceData oPerUpdateMIntegration = new PerformanceData(PerformanceDataType.UpdateMachineIntegration);
-                PerformanceData oPerSavePaperForm = new PerformanceData(PerformanceDataType.SavingPaperFormat);
+                PerformanceData oPerSavePaperwork = new PerformanceData(PerformanceDataType.ReleaseShowForm);
+                PerformanceData oPerReleaseToWIP = new PerformanceData(PerformanceDataType.ReleaseAll);
+                PerformanceData oPerRunBinLogic = new PerformanceData(PerformanceDataType.ReleaseBinning);
+                PerformanceData oPerUpdateMIntegration = new PerformanceData(PerformanceDataType.ReleaseMachineFiles);
+                PerformanceData oPerSavePaperForm = new PerformanceData(PerformanceDataType.ReleasePaperwork);
 
                 // determine the number of workorders
                 oPerSavePaperwork.Size = viewTagItems.Count;
@@ -189,10 +189,10 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                     // is still saved below.
                     if (bContinue && ((ArrayList)viewTagIDs).Count > 0)
                     {
-                        // The background queue is used only for ScheduleType schedules. Paperwork,
+                        // The background queue is used only for Assembly schedules. Paperwork,
                         // cut list and label formats go to the queue as one combined list, while
                         // machine files are passed separately.
-                        if (m_oConfig.BackgroundReleaseSchedules && oScheduleTypes == ScheduleTypes.ScheduleType)
+                        if (m_oConfig.BackgroundReleaseSchedules && oScheduleTypes == ScheduleTypes.Assembly)
                         {
                             // The selections are cloned so that AddRange does not grow the lists
                             // returned by the dialog.
@@ -378,8 +378,8 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
             try
             {
-                PerformanceData oPerSavePaperwork = new PerformanceData(PerformanceDataType.SavingPaperwork);
-                PerformanceData oPerReleaseToWIP = new PerformanceData(PerformanceDataType.ReleasingToWIP);
+                PerformanceData oPerSavePaperwork = new PerformanceData(PerformanceDataType.ReleaseShowForm);
+                PerformanceData oPerReleaseToWIP = new PerformanceData(PerformanceDataType.ReleaseAll);
 
                 List<PerformanceData> arPerData = new List<PerformanceData>();
 
@@ -473,7 +473,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                             this.m_clsAppObject.User.UserID.ToString(),
                             this.m_clsAppObject.User.MachineID.ToString(), 
                             shiftID, 
-                            ScheduleTypes.ScheduleType, 
+                            ScheduleTypes.Assembly, 
                             Guid.Empty.ToString());
                     }
 
@@ -565,9 +565,9 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                 }
 
                                 //Performance timer
-                                PerformanceData oPerRunBinLogic1 = new PerformanceData(PerformanceDataType.RunBinLogic);
-                                PerformanceData oPerUpdateMIntegration1 = new PerformanceData(PerformanceDataType.UpdateMachineIntegration);
-                                PerformanceData oPerSavePaperForm1 = new PerformanceData(PerformanceDataType.SavingPaperFormat);
+                                PerformanceData oPerRunBinLogic1 = new PerformanceData(PerformanceDataType.ReleaseBinning);
+                                PerformanceData oPerUpdateMIntegration1 = new PerformanceData(PerformanceDataType.ReleaseMachineFiles);
+                                PerformanceData oPerSavePaperForm1 = new PerformanceData(PerformanceDataType.ReleasePaperwork);
 
                                 // Timers for each schedule are always added to the list, even if
                                 // their phase does not run. That is unlike the single-schedule
@@ -633,7 +633,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                                         oPerSavePaperForm1.StartDate = DateTime.Now;
                                         PrintReleaseReportsRelatedSchedule(selectedView,
                                             assemblyStatus, arOCR, arLFile, arCutList, oBatchRelated, aseqIds,
-                                             oMasterSched.ScheduleID.ToString(), oWOSort, ApplyWOSort, WOGrp, ScheduleTypes.ScheduleType, oMasterSched.Name, sViewFilterIDs);
+                                             oMasterSched.ScheduleID.ToString(), oWOSort, ApplyWOSort, WOGrp, ScheduleTypes.Assembly, oMasterSched.Name, sViewFilterIDs);
                                         oPerSavePaperForm1.EndDate = DateTime.Now;
                                     }
 

@@ -760,7 +760,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
                             // ship dates as they stood before this change. Moving it after the
                             // update would compare against the new values.
                             WorkOrderList oShipDateOrders = m_oDataAccess.GetWorkOrdersWithChangedShipDate(oAffectedOrders, oForm.CompletionDate,
-                                (int)ShipDateCheckTypes.PlannedShipDate);
+                                (int)ShipDateCheckTypes.WorkOrderPlanShipDate);
 
                             m_oDataAccess.SendWorkOrdersToShipDateComQueue(oShipDateOrders, oForm.CommunicationNotes);
                         }

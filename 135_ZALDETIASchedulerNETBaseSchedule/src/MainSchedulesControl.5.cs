@@ -500,7 +500,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
 				bool flagRefresh = false;
 				
-				if (m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.ScheduleProduction)
+				if (m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.Assembly)
 				{
 					MasterScheduleList rel_Schedules = m_oDataAccess.GetRelatedSchedulesCount(m_oCurrentMasterSchedule.ScheduleID, m_clsAppObject.User.UserID.ToString());
 					// Any count other than one, including zero, goes through the related-schedules
@@ -508,11 +508,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 					if(rel_Schedules.Count != 1)
 						flagRefresh = DoReleaseToWIPRelatedSchedules(rel_Schedules, oView, items, m_eCurrentStatusView, m_eCurrentViewType, m_oCurrentMasterSchedule.ScheduleID);
 					else 
-						flagRefresh = DoReleaseToWIPNew(oView, items, m_eCurrentStatusView, m_eCurrentViewType, m_oCurrentMasterSchedule.ScheduleID, ScheduleTypes.ScheduleProduction);
+						flagRefresh = DoReleaseToWIPNew(oView, items, m_eCurrentStatusView, m_eCurrentViewType, m_oCurrentMasterSchedule.ScheduleID, ScheduleTypes.Assembly);
 				}
-				else if (m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.ScheduleMaster)
+				else if (m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.WorkOrder)
 				{
-					flagRefresh = 	DoReleaseToWIPNew(oView, items, m_eCurrentStatusView, m_eCurrentViewType, m_oCurrentMasterSchedule.ScheduleID, ScheduleTypes.ScheduleMaster);
+					flagRefresh = 	DoReleaseToWIPNew(oView, items, m_eCurrentStatusView, m_eCurrentViewType, m_oCurrentMasterSchedule.ScheduleID, ScheduleTypes.WorkOrder);
 				}
 				if(flagRefresh)
 					DoSearch();
@@ -742,11 +742,11 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 				// exists. Otherwise msgresult stays No.
 				if (mslist.Count > 1)
 				{
-					if (m_oConfig.RelatedChildScheduleCompletionBehavior == RelatedChildScheduleCompletionBehaviors.AskUser)
+					if (m_oConfig.RelatedChildScheduleCompletionBehavior == RelatedChildScheduleCompletionBehaviors.Prompt)
 					{
 						msgresult = MessageBox.Show("Would you like to complete all assemblies on related child schedules?", "Complete Child Schedule Assemblies", MessageBoxButtons.YesNo);
 					}
-					else if (m_oConfig.RelatedChildScheduleCompletionBehavior == RelatedChildScheduleCompletionBehaviors.AlwaysCompleteAll)
+					else if (m_oConfig.RelatedChildScheduleCompletionBehavior == RelatedChildScheduleCompletionBehaviors.Force)
 					{
 						msgresult = DialogResult.Yes;
 					}
@@ -770,7 +770,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
 				// Background release is used for production schedules and takes precedence over
 				// the direct paths. The user's answer goes to the queue as its last argument.
-				if ((m_oConfig.BackgroundReleaseSchedules == true) && (scheduleType == ScheduleTypes.ScheduleProduction))
+				if ((m_oConfig.BackgroundReleaseSchedules == true) && (scheduleType == ScheduleTypes.Assembly))
 				{
                     //Queue the release for background processing:
                     m_oDataAccess.AddToScheduleReleaseQueue(SequenceIDs, viewBatch, m_clsAppObject.User.UserID, m_clsAppObject.User.MachineID,
@@ -811,7 +811,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 					ReleaseToComplete(candidates, scheduleType, m_oCurrentMasterSchedule.ScheduleID, true);
 				}
 
-				if (scheduleType == ScheduleTypes.ScheduleProduction)
+				if (scheduleType == ScheduleTypes.Assembly)
 				{
 					// Report.txt is looked up in the folder holding the BaseDataAccess assembly.
 					string path = Path.GetDirectoryName(typeof(BaseDataAccess).Assembly.Location) + @"\Report.txt";

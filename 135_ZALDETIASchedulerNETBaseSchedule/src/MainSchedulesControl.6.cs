@@ -49,7 +49,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 						//bug fix because of bug number 1390-BugTracker
 						if(m_oCurrentMasterSchedule != null)
 						{
-							if(m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.AssemblySchedule)
+							if(m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.Assembly)
                                 oIViewTmp = ZALDETIA.View.AssemblyView.GenerateDefaultView(m_oConfig.UseFENMEROSchema);
 							else
 								oIViewTmp = ZALDETIA.View.WorkOrderView.GenerateDefaultView(m_oConfig.UseFENMEROSchema);
@@ -115,7 +115,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 
 				if(m_oCurrentMasterSchedule != null)
 				{
-					if ( m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.AssemblySchedule)
+					if ( m_oCurrentMasterSchedule.ScheduleType == ScheduleTypes.Assembly)
 					{
 						// Type 16 selects the cutlist rows for an assembly schedule; any other
 						// value selects the ordinary view rows.
@@ -135,7 +135,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 									string.Empty, false);
 							else
 								DoRefreshViewRelatedSchedule(oIViewTmp,alTagStrings, sScheduleID, string.Empty,
-									ScheduleTypes.AssemblySchedule, sQueryFilterIDs);
+									ScheduleTypes.Assembly, sQueryFilterIDs);
 						}
 
 					}
@@ -145,7 +145,7 @@ namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised
 							m_oDataAccess.GetWorkOrderViewItemsFromBatch(oIViewTmp, alTagStrings,false);
 						else
 							DoRefreshViewRelatedSchedule(oIViewTmp,alTagStrings, sScheduleID, string.Empty,
-								ScheduleTypes.WorkOrderSchedule, sQueryFilterIDs);
+								ScheduleTypes.WorkOrder, sQueryFilterIDs);
 					}
 				}
 				else

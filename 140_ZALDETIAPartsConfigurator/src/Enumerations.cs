@@ -17,9 +17,6 @@ namespace ZALDETIA.PartsConfigurator
         /// THe part is a custom part created by the user
         /// </summary>
         Custom,
-        Stocked = Stock,
-        // Named by 128 (the extended search).
-        StockParts = Stock, PartsDatabase = NonStock,
         // Members the configurator's screens name (appended).
         ProgrammingPointPart = 3
     }
@@ -48,11 +45,7 @@ namespace ZALDETIA.PartsConfigurator
         /// <summary>
         /// A grouping node (Type = 0 in the tree table) that holds other nodes and never parts.
         /// </summary>
-        Spacer,
-        Root = PartBrowserRoot,
-        Node = Normal,
-        // Named by 128 (the parts tree control).
-        PartsBrowser = PartBrowserRoot, CustomPart = Custom
+        Spacer
     }
 
     /// <summary>
@@ -90,14 +83,7 @@ namespace ZALDETIA.PartsConfigurator
         /// </summary>
         Stock = 0,
         NonStock,
-        Both,
-        StockOnly = Stock,
-        NonStockOnly = NonStock,
-        StockAndNonStock = Both,
-        ClientsOnlyShowStockItems = Stock,
-        ClientsOnlyShowNonStockItems = NonStock,
-        // Named by 128 (the extended search).
-        ExcludeStock = NonStock, OnlyStock = Stock
+        Both
     }
 
     /// <summary>

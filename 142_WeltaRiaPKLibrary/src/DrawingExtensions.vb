@@ -141,7 +141,7 @@ Public Module DrawingExtensions
                 ' RegionItems are changed inside the loop, never oPrimes, so the enumeration stays
                 ' valid.
                 Dim drawRegions = From drawItem In layer.oPrimes.OfType(Of Controls.RenderControl.Primes.ADrawItems)
-                                  Where drawItem.PrimeType = Controls.RenderControl.Primes.PrimeTypes.Region
+                                  Where drawItem.PrimeType = Controls.RenderControl.Primes.PrimeTypes.DrawRegion
                                   Select DirectCast(drawItem, Controls.RenderControl.Primes.DrawRegion)
                 For Each region In drawRegions
                     ' The loop walks backwards so RemoveAt does not shift items not yet visited.

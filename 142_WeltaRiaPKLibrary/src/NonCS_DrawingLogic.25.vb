@@ -436,7 +436,7 @@ Partial Public Class NonCS_DrawingLogic : Inherits VSAPKLibrary
                 Else
                     oLayer = New LayerContainer("Bow Bay Section")
                 End If
-                oRegion = New DrawRegion(PrimeFill.Outline)
+                oRegion = New DrawRegion(PrimeFill.None)
                 For Each oSegment In oSegmentList(intWindowCounter)
                     If oSegment.SegmentType = SegmentTypes.Line Then
                         oLine = oSegment

@@ -195,7 +195,7 @@ Partial Public Class NonCS_DrawingLogic
         Dim headBoardSegments As SegmentList = DrawRectangleSegments(boardStartX, boardEndY, headBoardWidth, headHeightOffset)
 
         If headBoardSegments Is Nothing = False Then
-            Dim headBoardRegion As New DrawRegion(PrimeFill.Transparent)
+            Dim headBoardRegion As New DrawRegion(PrimeFill.None)
 
             For Each segment As LineSegment In headBoardSegments
                 headBoardRegion.AddLine(segment.StartX, segment.StartY, segment.EndX, segment.EndY)
@@ -206,7 +206,7 @@ Partial Public Class NonCS_DrawingLogic
 
         Dim seatBoardSegments As SegmentList = DrawRectangleSegments(seatBoardStartX, seatBoardStartY, seatBoardWidth, seatHeightOffset)
         If seatBoardSegments Is Nothing = False Then
-            Dim seatBoardRegion As New DrawRegion(PrimeFill.Transparent)
+            Dim seatBoardRegion As New DrawRegion(PrimeFill.None)
             For Each segment As LineSegment In seatBoardSegments
                 seatBoardRegion.AddLine(segment.StartX, segment.StartY, segment.EndX, segment.EndY)
             Next

@@ -763,7 +763,7 @@ Partial Public Class NonCS_DrawingLogic
         ' A DimOrient value other than these three leaves orientation at its default value.
         Select Case DimOrientation
             Case GrilleBOMLogic.DimOrient.Angled
-                orientation = DorroTo.RenderControl.Primes.DimensionOrientation.Angled
+                orientation = DorroTo.RenderControl.Primes.DimensionOrientation.Angle
             Case GrilleBOMLogic.DimOrient.Horizontal
                 orientation = DorroTo.RenderControl.Primes.DimensionOrientation.Horizontal
             Case GrilleBOMLogic.DimOrient.Vertical

@@ -231,7 +231,7 @@ Public Class Eyebrow
             If bSecondDOSash Then
                 oRegion = New RenderControl.Primes.DrawRegion(RenderControl.Primes.PrimeFill.Opaque)
             Else
-                oRegion = New RenderControl.Primes.DrawRegion(RenderControl.Primes.PrimeFill.Clear)
+                oRegion = New RenderControl.Primes.DrawRegion(RenderControl.Primes.PrimeFill.None)
             End If
             ' The circle is centred at (StartX + Frame Width / 2, StartY - (Frame Radius - Frame
             ' Height)), so its top sits at StartY + Frame Height. fRadHeight is how far the inset
@@ -368,7 +368,7 @@ Public Class Eyebrow
                     oLC.AddPrime(oRegion)
 
                 ElseIf bSecondFixedSash Then
-                    oRegion = New RenderControl.Primes.DrawRegion(RenderControl.Primes.PrimeFill.Clear)
+                    oRegion = New RenderControl.Primes.DrawRegion(RenderControl.Primes.PrimeFill.None)
                     For Each oLine As LineSegment In oFixedGlass.GlassSegments
                         oRegion.AddLine(oLine.StartX, oLine.StartY, oLine.EndX, oLine.EndY)
                     Next

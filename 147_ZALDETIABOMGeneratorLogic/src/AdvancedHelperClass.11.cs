@@ -602,7 +602,7 @@ namespace ZALDETIA.BOMGenerator.Logic
 			else
 			{ sSQLCmd = sSQLCmd + ", vr_StandardRule = 0"; }
 			
-			if (SourceValueRule.RuleType == ValueRuleTypes.Standard)
+			if (SourceValueRule.RuleType == ValueRuleTypes.StandardRule)
 			{ sSQLCmd = sSQLCmd + ", vr_Value = '" + HelperRoutines.MakeStringSQLSafe(((StandardValueRule)SourceValueRule).Value) + "'"; }
 
 			if (SourceValueRule.RuleType == ValueRuleTypes.Compound)

@@ -323,7 +323,7 @@ namespace ZALDETIA.BOMGenerator.Logic
 
                 oReturnValueRule.Standard = Convert.ToBoolean(oDataRow["vr_StandardRule"]);
 
-                if (oReturnValueRule.RuleType == ValueRuleTypes.StandardValue)
+                if (oReturnValueRule.RuleType == ValueRuleTypes.StandardRule)
                 {
                     ((StandardValueRule)oReturnValueRule).SetValue(oDataRow["vr_Value"].ToString());
                 }

@@ -167,7 +167,7 @@ namespace ZALDETIA.BOMGenerator.Logic
                     case SRActions.AddCustomValue:
                     case SRActions.Decrease:
                     case SRActions.Increment:
-                    case SRActions.NoAction:
+                    case SRActions.None:
                     default:
                         break;
                 }

@@ -403,7 +403,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             // The column list and the value list are built in the same order: name, rule type,
             // standard flag, then the columns for the specific rule type. A column added on one
             // side has to be added on the other at the same position.
-            if (oSourceValueRule.RuleType == DataObjects.ValueObjects.ValueRuleTypes.Standard) //StandardValueRule
+            if (oSourceValueRule.RuleType == DataObjects.ValueObjects.ValueRuleTypes.StandardRule) //StandardValueRule
             {
                 strAddQuery += ", vr_Value";
             }
@@ -448,7 +448,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             {
                 strAddQuery += ", 0";
             }
-            if (oSourceValueRule.RuleType == BOMGenerator.Logic.DataObjects.ValueObjects.ValueRuleTypes.Standard) //StandardValueRule
+            if (oSourceValueRule.RuleType == BOMGenerator.Logic.DataObjects.ValueObjects.ValueRuleTypes.StandardRule) //StandardValueRule
             {
                 strAddQuery += ", '" + HelperRoutines.MakeStringSQLSafe(((BOMGenerator.Logic.DataObjects.ValueObjects.StandardValueRule)(oSourceValueRule)).Value) + "'";
             }

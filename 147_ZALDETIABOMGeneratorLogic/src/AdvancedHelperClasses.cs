@@ -382,7 +382,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             ExecuteSQLNonQuery(oSettings.ConnectionString, sbCmdText.ToString());
         }
         /// <summary>
-        /// Returns every rule of the given type whose action is not DoNothing, each with the target
+        /// Returns every rule of the given type whose action is not None, each with the target
         /// item that matches its type. The list is sorted by that target's name, then by RuleOrder.
         /// </summary>
         public BOMRuleList GetBasicBomRuleList(SimpleRuleTypes Type)
@@ -393,7 +393,7 @@ namespace ZALDETIA.BOMGenerator.Logic
 
             // The INNER JOIN drops rules that have no BOM_Rules row. The LEFT JOINs keep a rule
             // even when a given target kind is absent, leaving those columns NULL.
-            strQuery = "SELECT SR.ID, SR.Description, SR.RuleOrder,A.asm_Name as AssemblyName, A.asm_ID as AssemblyID, AI.inst_Name as AIName, AI.inst_ID as AIID, P.prt_Name as PName, P.prt_ID as PID, PrtI.inst_Name as PIName, PrtI.inst_ID as PIID, RC.rc_Code as RCName, RC.rc_ID as RCID FROM SimpleRules SR INNER JOIN BOM_Rules BR ON BR.br_SimpleRuleID = SR.ID LEFT OUTER JOIN BOM_Assemblies A ON A.asm_ID = BR.br_TargetAssemblyID LEFT OUTER JOIN BOM_Instructions AI ON AI.inst_ID = br_TargetAssmInstrID LEFT OUTER JOIN BOM_Parts P ON P.prt_ID = br_TargetPartID LEFT OUTER JOIN BOM_Instructions PrtI ON PrtI.inst_ID = br_TargetPartInstrID LEFT OUTER JOIN BOM_RoutingCodes RC ON RC.rc_ID = br_TargetRoutingCodeID WHERE SR.Type = " + Convert.ToInt32(Type).ToString() + " AND SR.Action <> " + Convert.ToInt32(SRActions.DoNothing).ToString() + " ";
+            strQuery = "SELECT SR.ID, SR.Description, SR.RuleOrder,A.asm_Name as AssemblyName, A.asm_ID as AssemblyID, AI.inst_Name as AIName, AI.inst_ID as AIID, P.prt_Name as PName, P.prt_ID as PID, PrtI.inst_Name as PIName, PrtI.inst_ID as PIID, RC.rc_Code as RCName, RC.rc_ID as RCID FROM SimpleRules SR INNER JOIN BOM_Rules BR ON BR.br_SimpleRuleID = SR.ID LEFT OUTER JOIN BOM_Assemblies A ON A.asm_ID = BR.br_TargetAssemblyID LEFT OUTER JOIN BOM_Instructions AI ON AI.inst_ID = br_TargetAssmInstrID LEFT OUTER JOIN BOM_Parts P ON P.prt_ID = br_TargetPartID LEFT OUTER JOIN BOM_Instructions PrtI ON PrtI.inst_ID = br_TargetPartInstrID LEFT OUTER JOIN BOM_RoutingCodes RC ON RC.rc_ID = br_TargetRoutingCodeID WHERE SR.Type = " + Convert.ToInt32(Type).ToString() + " AND SR.Action <> " + Convert.ToInt32(SRActions.None).ToString() + " ";
 
             // The ORDER BY column has to match the target that the second switch reads for the
             // same type. When you add a rule type, update both switches.

@@ -348,7 +348,7 @@ Public Class IsoscelesTriangle
       'Add the first layer and set the cutout if appropriate
       If bDO Then
         ePrimeFill = DorroTo.RenderControl.Primes.PrimeFill.Cutout
-      Else : ePrimeFill = DorroTo.RenderControl.Primes.PrimeFill.FillNone
+      Else : ePrimeFill = DorroTo.RenderControl.Primes.PrimeFill.None
       End If
       oDrawRegion = New DrawRegion(ePrimeFill)
 
@@ -470,7 +470,7 @@ Public Class IsoscelesTriangle
           Next
           oLayer.AddPrime(oDrawRegion)
         ElseIf bGlass Then
-          oDrawRegion = New DrawRegion(DorroTo.RenderControl.Primes.PrimeFill.FillNone)
+          oDrawRegion = New DrawRegion(DorroTo.RenderControl.Primes.PrimeFill.None)
           For Each oLS In oLowerGlass.GlassSegments
             oDrawRegion.AddLine(oLS.StartX, oLS.StartY, oLS.EndX, oLS.EndY)
           Next

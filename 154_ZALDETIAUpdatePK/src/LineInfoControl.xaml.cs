@@ -90,31 +90,31 @@ namespace ZALDETIA.UpdatePK
                 foreach (KeyValuePair<string, List<AttributeChange>> detail in result.AttributeChanges)
                 {
                     LineInfoDetailsControl ctlChanges
-                        = this.CreateDetailsControl(UpdatePKDetailTypes.AttributeChanges, detail.Key, detail.Value);
+                        = this.CreateDetailsControl(UpdatePKDetailTypes.AttributeChange, detail.Key, detail.Value);
                     stackPanelDetails.Children.Add(ctlChanges);
                 }
                 if (result.PricingChanges.Count > 0)
                 {
                     LineInfoDetailsControl ctlPricingChanges
-                        = this.CreateDetailsControl(UpdatePKDetailTypes.PricingChanges, resources.Strings.Pricing, result.PricingChanges);
+                        = this.CreateDetailsControl(UpdatePKDetailTypes.PricingChange, resources.Strings.Pricing, result.PricingChanges);
                     stackPanelDetails.Children.Add(ctlPricingChanges);
                 }
                 if (result.PromotionChanges.Count > 0)
                 {
                     LineInfoDetailsControl ctlPromotionChanges
-                        = this.CreateDetailsControl(UpdatePKDetailTypes.PromotionChanges, resources.Strings.Promotions, result.PromotionChanges);
+                        = this.CreateDetailsControl(UpdatePKDetailTypes.PromotionChange, resources.Strings.Promotions, result.PromotionChanges);
                     stackPanelDetails.Children.Add(ctlPromotionChanges);
                 }
                 if (result.Limitations.Count > 0)
                 {
                     LineInfoDetailsControl ctlLimitations
-                        = this.CreateDetailsControl(UpdatePKDetailTypes.Limitations, resources.Strings.Limitations, result.Limitations);
+                        = this.CreateDetailsControl(UpdatePKDetailTypes.Limitation, resources.Strings.Limitations, result.Limitations);
                     stackPanelDetails.Children.Add(ctlLimitations);
                 }
                 if (result.Errors.Count > 0)
                 {
                     LineInfoDetailsControl ctlErrors
-                        = this.CreateDetailsControl(UpdatePKDetailTypes.Errors, resources.Strings.Errors, result.Errors);
+                        = this.CreateDetailsControl(UpdatePKDetailTypes.Error, resources.Strings.Errors, result.Errors);
                     stackPanelDetails.Children.Add(ctlErrors);
                 }
             }

@@ -146,7 +146,7 @@ namespace ZALDETIA.UpdatePK
         /// <summary>
         /// Clears the columns and rebuilds them, so calling this again does not duplicate them. The
         /// cast of m_oChangeObject must match m_eType or it throws InvalidCastException. Every type
-        /// other than the four named ones is treated as Errors.
+        /// other than the four named ones is treated as Error.
         /// </summary>
         public void SetDetails()
         {
@@ -154,10 +154,10 @@ namespace ZALDETIA.UpdatePK
             int iItems = 0;
             tbName.Text = m_sName;
 
-            if (m_eType == UpdatePKDetailTypes.AttributeChanges ||
-                m_eType == UpdatePKDetailTypes.PricingChanges)
+            if (m_eType == UpdatePKDetailTypes.AttributeChange ||
+                m_eType == UpdatePKDetailTypes.PricingChange)
             {
-                if (m_eType == UpdatePKDetailTypes.AttributeChanges)
+                if (m_eType == UpdatePKDetailTypes.AttributeChange)
                 {
                     List<AttributeChange> changes = (List<AttributeChange>)m_oChangeObject;
                     iItems = changes.Count();
@@ -186,7 +186,7 @@ namespace ZALDETIA.UpdatePK
                     gvAttributeChanges.Columns.Add(gvcPriceDifferenceColumn);
                 }
             }
-            else if (m_eType == UpdatePKDetailTypes.PromotionChanges)
+            else if (m_eType == UpdatePKDetailTypes.PromotionChange)
             {
                 // Promotions set no summary text, so the summary stays empty while collapsed.
                 List<UpdatePKPromotionsChange> changes = (List<UpdatePKPromotionsChange>)m_oChangeObject;
@@ -196,7 +196,7 @@ namespace ZALDETIA.UpdatePK
 
                 gvAttributeChanges.Columns.Add(gvcMessage);
             }
-            else if (m_eType == UpdatePKDetailTypes.Limitations)
+            else if (m_eType == UpdatePKDetailTypes.Limitation)
             {
                 List<LimitationForUpdatePK> limitations = (List<LimitationForUpdatePK>)m_oChangeObject;
                 iItems = limitations.Count();
@@ -208,7 +208,7 @@ namespace ZALDETIA.UpdatePK
                 gvAttributeChanges.Columns.Add(gvcIcon);
                 gvAttributeChanges.Columns.Add(gvcMessage);
             }
-            else // Type Errors
+            else // Type Error
             {
                 List<UpdatePKError> errors = (List<UpdatePKError>)m_oChangeObject;
                 iItems = errors.Count();
@@ -290,8 +290,8 @@ namespace ZALDETIA.UpdatePK
 
                     switch (m_eType)
                     {
-                        case UpdatePKDetailTypes.AttributeChanges:
-                        case UpdatePKDetailTypes.PricingChanges:
+                        case UpdatePKDetailTypes.AttributeChange:
+                        case UpdatePKDetailTypes.PricingChange:
                             {
                                 if (m_bShowExtraPricingFields)
                                 {
@@ -311,8 +311,8 @@ namespace ZALDETIA.UpdatePK
                                 }
                             }
                             break;
-                        case UpdatePKDetailTypes.PromotionChanges:
-                        case UpdatePKDetailTypes.Limitations:
+                        case UpdatePKDetailTypes.PromotionChange:
+                        case UpdatePKDetailTypes.Limitation:
                             {
                                 gvcIcon.Width = 30.0;
                                 // The icon keeps a fixed 30 and the message takes the rest, so 500
@@ -328,7 +328,7 @@ namespace ZALDETIA.UpdatePK
                                 }
                             }
                             break;
-                        case UpdatePKDetailTypes.Errors:
+                        case UpdatePKDetailTypes.Error:
                             {
                                 // The View button column keeps a fixed 85; 500 leaves 415 for the
                                 // error text.

@@ -12,12 +12,6 @@ namespace ZALDETIA.UpdatePKBusinessLogic {
         Limitation,
         Error,
         PromotionChange,
-        // The names the update window (154) gives them.
-        AttributeChanges = AttributeChange,
-        PricingChanges = PricingChange,
-        Limitations = Limitation,
-        Errors = Error,
-        PromotionChanges = PromotionChange,
     }
     #endregion
 }

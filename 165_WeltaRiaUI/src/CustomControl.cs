@@ -168,7 +168,7 @@ public class CustomControl : System.Windows.Forms.UserControl
                     else
                         sCurrentSelectedString = "";
                     oPropItem = new PropAttributeItem(oQ.DisplayName, sCurrentSelectedString);
-                    oPropItem.Type = DorroTo.PropControl.PropAttributeType.UIComboBox;//A UIComboBox is a Select List
+                    oPropItem.Type = DorroTo.PropControl.PropAttributeType.DropList;//A UIComboBox is a Select List
                     oPropItem.ID = oQ.QuestionID; 
                     // Only visible answers become choices, so the current answer's text may not
                     // match any item in the list.
@@ -188,7 +188,7 @@ public class CustomControl : System.Windows.Forms.UserControl
                         oPropItem = new PropAttributeItem(oQ.DisplayName, oQ.CurrentFloatValue.ToString());
                     else
                         oPropItem = new PropAttributeItem(oQ.DisplayName, oQ.CurrentStringValue);
-                    oPropItem.Type = DorroTo.PropControl.PropAttributeType.UITextBox;
+                    oPropItem.Type = DorroTo.PropControl.PropAttributeType.EditText;
                     oPropItem.ID = oQ.QuestionID;
                     oPropItem.Tag = oQ;
                     propControl1.AddCategoryAttribute(gCategoryID, ref oPropItem);

@@ -91,7 +91,7 @@ namespace WeltaRia.UI
                 // The single-unit copy option is never offered in assessment mode. When it is
                 // offered, it starts disabled and is enabled only if the library reports at least
                 // one window in the group that can be copied.
-                m_bEnableCopyAndMullSingleUnit = !forAssessment && allowedActions.Contains(MullingActions.MullingCombinedWithCopyPartialSelection);
+                m_bEnableCopyAndMullSingleUnit = !forAssessment && allowedActions.Contains(MullingActions.AddCopyOfPartialUnit);
                 rdoCopyAndMullSingle.Visibility = m_bEnableCopyAndMullSingleUnit ? Visibility.Visible : Visibility.Collapsed;
                 if (m_bEnableCopyAndMullSingleUnit)
                 {
@@ -108,18 +108,18 @@ namespace WeltaRia.UI
                         }
                 }
 
-                if (!allowedActions.Contains(MullingActions.Mulling))
+                if (!allowedActions.Contains(MullingActions.AddUnit))
                     rdoMullNewUnit.IsEnabled = false;
 
-                if (!allowedActions.Contains(MullingActions.MullingCombinedWithCopy))
+                if (!allowedActions.Contains(MullingActions.AddCopyOfUnit))
                     rdoCopyAndMull.IsEnabled = false;
             }
 
             // Removal is hidden unless the caller allows it. When it is shown, it is still
-            // disabled unless allowedActions explicitly contains UnitRemoval.
+            // disabled unless allowedActions explicitly contains RemoveUnit.
             if (allowRemoveUnit)
             {
-                if (allowedActions == null || allowedActions.Count == 0 || !allowedActions.Contains(MullingActions.UnitRemoval))
+                if (allowedActions == null || allowedActions.Count == 0 || !allowedActions.Contains(MullingActions.RemoveUnit))
                     radioButtonRemoveUnit.IsEnabled = false;
             }
             else
@@ -386,7 +386,7 @@ namespace WeltaRia.UI
         {
             if (rdoMullNewUnit.IsChecked.Value)
             {
-                ChosenMullingAction = MullingActions.Mulling;
+                ChosenMullingAction = MullingActions.AddUnit;
                 // The site control is created once and reused on later selections. Its workflow
                 // flag is reset each time because the copy path sets it to true.
                 if (m_ctrlChooseMullingSite == null)
@@ -423,11 +423,11 @@ namespace WeltaRia.UI
                 var bRemoveUnit = radioButtonRemoveUnit.IsChecked.GetValueOrDefault(false);
                 var bCopyAndMullSingleUnit = rdoCopyAndMullSingle.IsChecked.GetValueOrDefault(false);
                 if(bRemoveUnit)
-                    ChosenMullingAction = MullingActions.UnitRemoval;
+                    ChosenMullingAction = MullingActions.RemoveUnit;
                 else if (bCopyAndMullSingleUnit)
-                    ChosenMullingAction = MullingActions.MullingCombinedWithCopyPartialSelection;
+                    ChosenMullingAction = MullingActions.AddCopyOfPartialUnit;
                 else
-                    ChosenMullingAction = MullingActions.MullingCombinedWithCopy;
+                    ChosenMullingAction = MullingActions.AddCopyOfUnit;
 
                 // The unit control is created with the removal and single-unit flags of the first
                 // selection only. Later switches just update its prompt text through
@@ -532,7 +532,7 @@ namespace WeltaRia.UI
             // taken for either removal or copy.
             if (m_ctrlChooseMullingUnit.FindSelectedWindowOrWindowSet(out selectedWindowset, out selectedWindow))
             {
-                if (ChosenMullingAction == MullingActions.UnitRemoval)
+                if (ChosenMullingAction == MullingActions.RemoveUnit)
                 {
                     RemoveUnitCheck(selectedWindowset);
                 }
@@ -639,7 +639,7 @@ namespace WeltaRia.UI
         {
             if (m_ctrlChooseMullingUnit == null)
             {
-                m_ctrlChooseMullingUnit = new CtrlChooseMullingUnit(m_oWindowGroup, m_oConfig, ChosenMullingAction == MullingActions.MullingCombinedWithCopyPartialSelection, ChosenMullingAction == MullingActions.UnitRemoval);
+                m_ctrlChooseMullingUnit = new CtrlChooseMullingUnit(m_oWindowGroup, m_oConfig, ChosenMullingAction == MullingActions.AddCopyOfPartialUnit, ChosenMullingAction == MullingActions.RemoveUnit);
                 if (_currentStyles != null)
                 {
                     m_ctrlChooseMullingUnit.SetStyles(_currentStyles);

@@ -392,7 +392,7 @@ namespace WeltaRia.UI
 			
 			PropAttributeItem oPAI = new PropAttributeItem( QuestionName, MullTypeDisplayName );
 			oPAI.ID = BusinessLogicMulls.MULLTYPE_QUESTION_ID;
-			oPAI.Type = PropAttributeType.List;
+			oPAI.Type = PropAttributeType.DropList;
 			oPAI.Locked = LockMull;
 
 			foreach( MullTypes Type in Types )
@@ -422,7 +422,7 @@ namespace WeltaRia.UI
 			
 			PropAttributeItem oPAI = new PropAttributeItem( QuestionName, MullOptionName );
 			oPAI.ID = BusinessLogicMulls.MULLOPTION_QUESTION_ID;
-			oPAI.Type = PropAttributeType.List;
+			oPAI.Type = PropAttributeType.DropList;
 			oPAI.Locked = LockMull;
 			
 			foreach( MullOption oO in Options )
@@ -482,7 +482,7 @@ namespace WeltaRia.UI
 				PropAttributeItem oPAI = new PropAttributeItem( NameQuestion, CurrentAnswerDisplayName );
 				oPAI.ID = BusinessLogicMulls.MULLVALUE_QUESTION_ID;
 
-				oPAI.Type = PropAttributeType.List;
+				oPAI.Type = PropAttributeType.DropList;
 
 			    oPAI.Locked = LockMull;
 				AddAlternateAttributes(oPAI, null);
@@ -504,7 +504,7 @@ namespace WeltaRia.UI
 				{
 					oPAI = new PropAttributeItem( NameCustom, CurrentCustomAnswerDisplayName );
 					oPAI.ID = BusinessLogicMulls.CUSTOMMULLVALUE_QUESTION_ID;
-					oPAI.Type = PropAttributeType.Text;
+					oPAI.Type = PropAttributeType.EditText;
 					oPAI.Locked = LockMull;
 					AddAlternateAttributes(oPAI, null);
 					oPAI.BackGroundColor = CommonFunctions.GetBackgroundColorForStopType( m_lMulls.CustomMullValueStopType, ( m_oAppConfig != null && m_oAppConfig.UseGrayBackgroundForLockedFields && oPAI.Locked ) );
@@ -513,20 +513,20 @@ namespace WeltaRia.UI
 			}
 			else
 			{
-				// One field carries both the standard and the custom value. Its type is List when
-				// no custom value is allowed, EditableList when custom and standard values are
-				// both allowed, and Text when only custom is allowed.
+				// One field carries both the standard and the custom value. Its type is DropList when
+				// no custom value is allowed, DropDown when custom and standard values are
+				// both allowed, and EditText when only custom is allowed.
 				string CurrentDisplayName = (CurrentAnswerIsCustom) ? CurrentCustomAnswerDisplayName : CurrentAnswerDisplayName;
 
 				PropAttributeItem oPAI = new PropAttributeItem( NameQuestion, CurrentDisplayName );
 				oPAI.ID = BusinessLogicMulls.MULLVALUE_QUESTION_ID;
 
 				if( !AllowCustom ) 
-					oPAI.Type = PropAttributeType.List;
+					oPAI.Type = PropAttributeType.DropList;
 				else if( UseDropDown ) 
-					oPAI.Type = PropAttributeType.EditableList;
+					oPAI.Type = PropAttributeType.DropDown;
 				else
-					oPAI.Type = PropAttributeType.Text;
+					oPAI.Type = PropAttributeType.EditText;
 
 				oPAI.Locked = LockMull;
 				AddAlternateAttributes(oPAI, null);
@@ -558,7 +558,7 @@ namespace WeltaRia.UI
 
 			PropAttributeItem oPAI = new PropAttributeItem( QuestionName, MirrorAnswer );
 			oPAI.ID = BusinessLogicMulls.MULLMIRROR_QUESTION_ID;
-			oPAI.Type = PropAttributeType.List;
+			oPAI.Type = PropAttributeType.DropList;
 			oPAI.Locked = LockMirror;
 
 			// The list values are the integer values of CommonMirrorAnswer. HandleMirrorChange receives
@@ -599,7 +599,7 @@ namespace WeltaRia.UI
 						CurrentAnswerDisplayName = GeneralMath.DoFrontEndConversion(m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, oQ.UOMConversion, m_oNumericDisplayParameters.FractionTolerance, oQ.CurrentAnswer.DisplayName);
 					
 					oPAI = new PropAttributeItem(oQ.DisplayName, CurrentAnswerDisplayName);
-					oPAI.Type = PropAttributeType.List;
+					oPAI.Type = PropAttributeType.DropList;
 
 				    oPAI.Locked = oQ.Locked;
 
@@ -645,7 +645,7 @@ namespace WeltaRia.UI
 						CurrentFloatDisplayName = GeneralMath.DoFrontEndConversion( m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, oQ.UOMConversion, m_oNumericDisplayParameters.FractionTolerance, oQ.CurrentFloatValue);
 
 					oPAI = new PropAttributeItem(oQ.DisplayName, CurrentFloatDisplayName);
-					oPAI.Type = PropAttributeType.Text;
+					oPAI.Type = PropAttributeType.EditText;
 
 				    oPAI.Locked = oQ.Locked;
 
@@ -681,7 +681,7 @@ namespace WeltaRia.UI
 						CurrentAnswerDisplayName = oQ.CurrentAnswer.DisplayName;
 					
 					oPAI = new PropAttributeItem(oQ.DisplayName, CurrentAnswerDisplayName);
-					oPAI.Type = PropAttributeType.List;
+					oPAI.Type = PropAttributeType.DropList;
 					oPAI.ID = oQ.QuestionID;
 					oPAI.Locked = oQ.Locked;
 
@@ -717,7 +717,7 @@ namespace WeltaRia.UI
 					break;
 				case QuestionTypes.String:
 					oPAI = new PropAttributeItem(oQ.DisplayName, oQ.CurrentStringValue);
-					oPAI.Type = PropAttributeType.Text;
+					oPAI.Type = PropAttributeType.EditText;
 				    oPAI.Locked = oQ.Locked;
 				    // In mull extended we have to lock any extensible mull question that 
 				    // RequiresAllUnitsInWindowSetSelected, if not all mulls in the selected window
@@ -824,12 +824,12 @@ namespace WeltaRia.UI
 
 			switch( BusinessLogicMulls.HandleQuestionChange(oTag.oQ, EA.StringAnswer, AnswerID, IgnoreStackingLock, true, m_oMullHelpers, m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, AnsweredBy.Operator) )
 			{
-				case HandleQuestionChangeResult.ValueChanged:
+				case HandleQuestionChangeResult.AnswerApplied:
 					OnPropertyChanged();
 					break;
-				// Revert means the business layer refused the value, so the panel is rebuilt to
+				// AnswerRejected means the business layer refused the value, so the panel is rebuilt to
 				// show the stored value again.
-				case HandleQuestionChangeResult.Revert:
+				case HandleQuestionChangeResult.AnswerRejected:
 					RedisplayMulls();
 					break;
 			}
@@ -881,10 +881,10 @@ namespace WeltaRia.UI
 			{
 				switch( BusinessLogicMulls.HandleStandardValueChange( EA.ListAnswer.ID, EA.StringAnswer, this.NewlyStackedWS, IgnoreStackingLock, m_lMulls, true, m_oMullHelpers, m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, AnsweredBy.Operator) )
 				{
-					case HandleQuestionChangeResult.ValueChanged:
+					case HandleQuestionChangeResult.AnswerApplied:
 						OnPropertyChanged();
 						break;
-					case HandleQuestionChangeResult.Revert:
+					case HandleQuestionChangeResult.AnswerRejected:
 						RedisplayMulls();
 						break;
 				}
@@ -903,10 +903,10 @@ namespace WeltaRia.UI
 			{
 				switch( BusinessLogicMulls.HandleCustomValueChange( EA.StringAnswer, m_lMulls, this.NewlyStackedWS, IgnoreStackingLock, true, m_oMullHelpers, m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, AnsweredBy.Operator) )
 				{
-					case HandleQuestionChangeResult.ValueChanged:
+					case HandleQuestionChangeResult.AnswerApplied:
 						OnPropertyChanged();
 						break;
-					case HandleQuestionChangeResult.Revert:
+					case HandleQuestionChangeResult.AnswerRejected:
 						RedisplayMulls();
 						break;
 				}

@@ -1160,10 +1160,10 @@ namespace WeltaRia.UI
                 case PerformQuickCodeResult.OK:
                     DialogResult = true;
                     break;
-                case PerformQuickCodeResult.INVALID_CODE:
+                case PerformQuickCodeResult.InvalidQuickCode:
                     ZALDETIABox.Show(Strings.InvalidCode, Strings.QuickCode);
                     break;
-                case PerformQuickCodeResult.REQUIRES_QUESTIONS:
+                case PerformQuickCodeResult.NormalQuickCode:
                     {
                         StandardList oStandardsList = null;
                         AWindowset unit = m_oAddFormBusinessLogic.ApplyLayoutQuestionsForNormalQuickCode(c, out oStandardsList);

@@ -58,7 +58,7 @@ namespace WeltaRia.UI
 			switch (question.QuestionType)
 			{
 				case QuestionTypes.MultiChoiceNumeric:
-					attrType = PropAttributeType.DropDownList;
+					attrType = PropAttributeType.DropList;
 					if (allAnswers != null)
 					{
 						foreach (Answer answ in question.Answers)
@@ -78,7 +78,7 @@ namespace WeltaRia.UI
 				// Text answers go to the list with their display names unconverted, unlike
 				// numeric ones.
 				case QuestionTypes.MultiChoiceText:
-					attrType = PropAttributeType.DropDownList;
+					attrType = PropAttributeType.DropList;
 					if (allAnswers != null)
 					{
 						foreach (Answer answ in question.Answers)
@@ -94,7 +94,7 @@ namespace WeltaRia.UI
 					}
 					break;
 				case QuestionTypes.Continuous:
-					attrType = PropAttributeType.DropDownList;
+					attrType = PropAttributeType.DropList;
 					break;
 				default:
 					break;
@@ -115,7 +115,7 @@ namespace WeltaRia.UI
 			switch (dimension.QuestionType)
 			{
 				case QuestionTypes.MultiChoiceNumeric:
-					attrType = PropAttributeType.DropDownList;
+					attrType = PropAttributeType.DropList;
 					if (allAnswers != null)
 					{
 						foreach (Answer answ in dimension.Answers)
@@ -133,10 +133,10 @@ namespace WeltaRia.UI
 					}
 					break;
 				case QuestionTypes.MultipleChoice:
-					attrType = PropAttributeType.BooleanList;
+					attrType = PropAttributeType.DropDownCheckBox;
 					break;
 				default:
-					attrType = PropAttributeType.DropDownList;
+					attrType = PropAttributeType.DropList;
 					break;
 			}
 

@@ -108,7 +108,7 @@ Public Class Quattrefoil
             Dim oPrimeFill As PrimeFill
             ' The daylight opening is drawn unfilled; other layers let the fill be detected.
             If bDoDO Then
-                oPrimeFill = PrimeFill.DoNotFill
+                oPrimeFill = PrimeFill.None
             Else
                 oPrimeFill = PrimeFill.AutoDetect
             End If

@@ -467,7 +467,7 @@ namespace ZALDETIA.CenterpointUI
             Guid gCategoryID = propControlSearch.AddCategory(CenterpointUIResources.Strings.Search);
 
             oPAI = new PropAttributeItem(String.Format(CenterpointUIResources.Strings.ClientNumberLabel, sCustomer), "");
-            oPAI.Type = PropAttributeType.ptString;
+            oPAI.Type = PropAttributeType.EditText;
             oPAI.ID = Guid.NewGuid();	// This is redundant, but it ensures the process is the same for all cases
             oSearch = new SqlSearch();
             oSearch.DisplayName = "Customer Number";
@@ -477,7 +477,7 @@ namespace ZALDETIA.CenterpointUI
             propControlSearch.AddCategoryAttribute(gCategoryID, ref oPAI);
 
             oPAI = new PropAttributeItem(String.Format(CenterpointUIResources.Strings.SecondaryClientNumberLabel, sCustomer), "");
-            oPAI.Type = PropAttributeType.ptString;
+            oPAI.Type = PropAttributeType.EditText;
             oPAI.ID = Guid.NewGuid();	// This is redundant, but it ensures the process is the same for all cases
             oSearch = new SqlSearch();
             oSearch.DisplayName = "Secondary Customer Number";
@@ -487,7 +487,7 @@ namespace ZALDETIA.CenterpointUI
             propControlSearch.AddCategoryAttribute(gCategoryID, ref oPAI);
 
             oPAI = new PropAttributeItem(String.Format(CenterpointUIResources.Strings.ClientNameLabel, sCustomer), "");
-            oPAI.Type = PropAttributeType.ptString;
+            oPAI.Type = PropAttributeType.EditText;
             oPAI.ID = Guid.NewGuid();	// This is redundant, but it ensures the process is the same for all cases
             oSearch = new SqlSearch();
             oSearch.DisplayName = "Client Name";
@@ -499,7 +499,7 @@ namespace ZALDETIA.CenterpointUI
             // The list values are made by the same wrapper DoSearch compares against, so both must
             // use the same resource manager.
             oPAI = new PropAttributeItem(String.Format(CenterpointUIResources.Strings.ClientStatusLabel, sCustomer), new EnumUIWrapper<ClientFilter>(ClientFilter.ShowActive, CommonLibraryResources.Strings.ResourceManager).ToString());
-            oPAI.Type = PropAttributeType.ptList;
+            oPAI.Type = PropAttributeType.DropList;
             oPAI.ID = m_gStatusID;
             foreach (ClientFilter oCF in Enum.GetValues(typeof(ClientFilter)))
                 oPAI.Values.Add(new EnumUIWrapper<ClientFilter>(oCF, CommonLibraryResources.Strings.ResourceManager).ToString());
@@ -511,7 +511,7 @@ namespace ZALDETIA.CenterpointUI
             propControlSearch.AddCategoryAttribute(gCategoryID, ref oPAI);
 
             oPAI = new PropAttributeItem(String.Format(CenterpointUIResources.Strings.ClientCityLabel, sCustomer), "");
-            oPAI.Type = PropAttributeType.ptString;
+            oPAI.Type = PropAttributeType.EditText;
             oPAI.ID = Guid.NewGuid();	// This is redundant, but it ensures the process is the same for all cases
             oSearch = new SqlSearch();
             oSearch.DisplayName = "Client City";
@@ -524,7 +524,7 @@ namespace ZALDETIA.CenterpointUI
                 oPAI = new PropAttributeItem(sCustomer + " " + m_oAppObject.AppConfig.SystemNameStateName, "");
             else
                 oPAI = new PropAttributeItem(sCustomer + " " + CenterpointUIResources.Strings.State, "");
-            oPAI.Type = PropAttributeType.ptString;
+            oPAI.Type = PropAttributeType.EditText;
             oPAI.ID = Guid.NewGuid();	// This is redundant, but it ensures the process is the same for all cases
             oSearch = new SqlSearch();
             oSearch.DisplayName = "Client State";
@@ -538,7 +538,7 @@ namespace ZALDETIA.CenterpointUI
                 oPAI = new PropAttributeItem(sCustomer + " " + m_oAppObject.AppConfig.SystemNameZipName, "");
             else
                 oPAI = new PropAttributeItem(sCustomer + " " + CenterpointUIResources.Strings.PostalCode, "");
-            oPAI.Type = PropAttributeType.ptString;
+            oPAI.Type = PropAttributeType.EditText;
             oPAI.ID = Guid.NewGuid();	// This is redundant, but it ensures the process is the same for all cases
             oSearch = new SqlSearch();
             oSearch.DisplayName = "Client Postal Code";
@@ -548,7 +548,7 @@ namespace ZALDETIA.CenterpointUI
             propControlSearch.AddCategoryAttribute(gCategoryID, ref oPAI);
 
             oPAI = new PropAttributeItem(String.Format(CenterpointUIResources.Strings.ClientPhoneNumberLabel, sCustomer), "");
-            oPAI.Type = PropAttributeType.ptString;
+            oPAI.Type = PropAttributeType.EditText;
             oPAI.ID = Guid.NewGuid();	// This is redundant, but it ensures the process is the same for all cases
             oSearch = new SqlSearch();
             oSearch.DisplayName = "Client Phone Number";
@@ -561,7 +561,7 @@ namespace ZALDETIA.CenterpointUI
             if (this.m_oAppObject.AppConfig.UseDealerClientType == true)
             {
                 oPAI = new PropAttributeItem(String.Format(CenterpointUIResources.Strings.ClientTypeLabel, sCustomer), "");
-                oPAI.Type = PropAttributeType.ptList;
+                oPAI.Type = PropAttributeType.DropList;
                 oPAI.ID = this.m_gDealerClientTypeID;
                 foreach (DealerClientType oCF in Enum.GetValues(typeof(DealerClientType)))
                     oPAI.Values.Add(DealerClientTypeStatic.ConvertToReadableString(oCF));
@@ -593,7 +593,7 @@ namespace ZALDETIA.CenterpointUI
                     
                     
                         oPAI = new PropAttributeItem(sCustomer + " " + sControlText, "");
-                        oPAI.Type = PropAttributeType.ptString;
+                        oPAI.Type = PropAttributeType.EditText;
                         oPAI.ID = Guid.NewGuid();
                         oSearch = new SqlSearch();
                         oSearch.DisplayName = sControlText;

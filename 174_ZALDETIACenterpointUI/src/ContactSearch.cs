@@ -358,41 +358,41 @@ namespace ZALDETIA.CenterpointUI
 			// the matching generic items are left out.
 			if (m_bServerSideContactsEnabled == false)
 			{
-				AddSearchItem(categoryID, (addressType + " Name").Trim(), PropAttributeType.Generic, Guid.NewGuid(),
+				AddSearchItem(categoryID, (addressType + " Name").Trim(), PropAttributeType.EditText, Guid.NewGuid(),
 					(addressType + " Name").Trim(), "ShipName", typeof(string));
 			}
-			AddSearchItem(categoryID, (addressType + " Address 1").Trim(), PropAttributeType.Generic, Guid.NewGuid(),
+			AddSearchItem(categoryID, (addressType + " Address 1").Trim(), PropAttributeType.EditText, Guid.NewGuid(),
 				(addressType + " Address 1").Trim(), "ShipAddr1", typeof(string));
-			AddSearchItem(categoryID, (addressType + " Address 2").Trim(), PropAttributeType.Generic, Guid.NewGuid(),
+			AddSearchItem(categoryID, (addressType + " Address 2").Trim(), PropAttributeType.EditText, Guid.NewGuid(),
 				(addressType + " Address 2").Trim(), "ShipAddr2", typeof(string));
-			AddSearchItem(categoryID, (addressType + " City").Trim(), PropAttributeType.Generic, Guid.NewGuid(),
+			AddSearchItem(categoryID, (addressType + " City").Trim(), PropAttributeType.EditText, Guid.NewGuid(),
 				(addressType + " City").Trim(), "ShipCity", typeof(string));
-			AddSearchItem(categoryID, (addressType + " State").Trim(), PropAttributeType.Generic, Guid.NewGuid(),
+			AddSearchItem(categoryID, (addressType + " State").Trim(), PropAttributeType.EditText, Guid.NewGuid(),
 				(addressType + " State").Trim(), "ShipState", typeof(string));
-			AddSearchItem(categoryID, (addressType + " Zip").Trim(), PropAttributeType.Generic, Guid.NewGuid(),
+			AddSearchItem(categoryID, (addressType + " Zip").Trim(), PropAttributeType.EditText, Guid.NewGuid(),
 				(addressType + " Zip").Trim(), "ShipZip", typeof(string));
 			if (m_bServerSideContactsEnabled == false)
 			{
-				AddSearchItem(categoryID, (addressType + " Phone").Trim(), PropAttributeType.Generic, Guid.NewGuid(),
+				AddSearchItem(categoryID, (addressType + " Phone").Trim(), PropAttributeType.EditText, Guid.NewGuid(),
 					(addressType + " Phone").Trim(), "ShipPhone", typeof(string));
 			}
 			if (m_oAppObject.AppConfig.HideSoldToBillingTab == false)
 			{
-				AddSearchItem(categoryID, "Billing Name", PropAttributeType.Generic, Guid.NewGuid(),
+				AddSearchItem(categoryID, "Billing Name", PropAttributeType.EditText, Guid.NewGuid(),
 					"Billing Name", "BillName", typeof(string));
-				AddSearchItem(categoryID, "Billing Address 1", PropAttributeType.Generic, Guid.NewGuid(),
+				AddSearchItem(categoryID, "Billing Address 1", PropAttributeType.EditText, Guid.NewGuid(),
 					"Billing Address 1", "BillAddr1", typeof(string));
-				AddSearchItem(categoryID, "Billing Address 2", PropAttributeType.Generic, Guid.NewGuid(),
+				AddSearchItem(categoryID, "Billing Address 2", PropAttributeType.EditText, Guid.NewGuid(),
 					"Billing Address 2", "BillAddr2", typeof(string));
-				AddSearchItem(categoryID, "Billing City", PropAttributeType.Generic, Guid.NewGuid(),
+				AddSearchItem(categoryID, "Billing City", PropAttributeType.EditText, Guid.NewGuid(),
 					"Billing City", "BillCity", typeof(string));
-				AddSearchItem(categoryID, "Billing State", PropAttributeType.Generic, Guid.NewGuid(),
+				AddSearchItem(categoryID, "Billing State", PropAttributeType.EditText, Guid.NewGuid(),
 					"Billing State", "BillState", typeof(string));
-				AddSearchItem(categoryID, "Billing Zip", PropAttributeType.Generic, Guid.NewGuid(),
+				AddSearchItem(categoryID, "Billing Zip", PropAttributeType.EditText, Guid.NewGuid(),
 					"Billing Zip", "BillZip", typeof(string));
 				if (m_bServerSideContactsEnabled == false)
 				{
-					AddSearchItem(categoryID, "Billing Phone", PropAttributeType.Generic, Guid.NewGuid(),
+					AddSearchItem(categoryID, "Billing Phone", PropAttributeType.EditText, Guid.NewGuid(),
 						"Billing Phone", "BillPhone", typeof(string));
 				}
 			}

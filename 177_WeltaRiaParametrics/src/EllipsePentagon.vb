@@ -358,7 +358,7 @@ Public Class EllipsePentagon
                 ' layers stay transparent.
                 pf = DorroTo.RenderControl.Primes.PrimeFill.Solid
             Else
-                pf = DorroTo.RenderControl.Primes.PrimeFill.Transparent
+                pf = DorroTo.RenderControl.Primes.PrimeFill.None
             End If
             'was ldg.
             Dim dr As DorroTo.RenderControl.Primes.DrawRegion
@@ -496,7 +496,7 @@ Public Class EllipsePentagon
                     Next
                     lc.AddPrime(dr)
                 ElseIf bDO Then
-                    dr = New DorroTo.RenderControl.Primes.DrawRegion(DorroTo.RenderControl.Primes.PrimeFill.Transparent)
+                    dr = New DorroTo.RenderControl.Primes.DrawRegion(DorroTo.RenderControl.Primes.PrimeFill.None)
                     Dim gls As LineSegment
                     For Each gls In glDO.GlassSegments 'if this were to hit edges... this would be b1t@h
                         dr.AddLine(gls.StartX, gls.StartY, gls.EndX, gls.EndY)

@@ -158,7 +158,7 @@ Public Class Diamond
             If bDaylightOpeningDrawn Then
                 eBrushStyle = DorroTo.RenderControl.Primes.PrimeFill.DaylightOpeningDiamond
             Else
-                eBrushStyle = DorroTo.RenderControl.Primes.PrimeFill.GlassAreaDiamond
+                eBrushStyle = DorroTo.RenderControl.Primes.PrimeFill.Window
             End If
             Dim oDR As New DorroTo.RenderControl.Primes.DrawRegion(eBrushStyle)
 

@@ -128,7 +128,7 @@ namespace WeltaRia.RoomConfigurator
 		private void AddQuestion(Question oQ, PropCategoryItem oPCI)
 		{			
 			string sDisplayValue = "";
-			PropAttributeType qType = PropAttributeType.STRING;
+			PropAttributeType qType = PropAttributeType.EditText;
 			ArrayList oValues = new ArrayList();
 			
 
@@ -153,7 +153,7 @@ namespace WeltaRia.RoomConfigurator
 					sDisplayValue = oQ.CurrentStringValue;
 					break;
 				case QuestionTypes.LookupValue:	//Choice
-					qType = PropAttributeType.LIST;
+					qType = PropAttributeType.DropList;
 
 					if (oQ.CurrentAnswer != null)
 					{
@@ -193,7 +193,7 @@ namespace WeltaRia.RoomConfigurator
 
 				// These answer names are shown exactly as stored, with no measurement conversion.
 				case QuestionTypes.ValueListNonEditable:	//Valuelist - as supported by ConfiguratorWin
-					qType = PropAttributeType.LIST;
+					qType = PropAttributeType.DropList;
 
 					if (oQ.CurrentAnswer != null)
 					{

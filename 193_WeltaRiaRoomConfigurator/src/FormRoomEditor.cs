@@ -667,7 +667,7 @@ namespace WeltaRia.RoomConfigurator
 		private object CreateUXConfigurator(AWindowGroup oAWG, string FormTitle, Limitations oLimitation)
 		{
 			return new CombinedProductSelectionAndDEC(new CombinedProductSelectionAndDECConfiguration(null, this.m_oLIM, this.m_oConfigApp, this.m_oQuote, false, false, m_oIDA, null, this.m_sToken, this.Icon, FormTitle, this.m_oNumericDisplayParameters.DisplayMeasurementType, this.m_oNumericDisplayParameters.FractionTolerance, false, false, this.VersionInfo,
-                false, -1, true, false, false, this.m_bReadOnly, this.CenterpointAppObject, ProgrammingPoints, null, null, this.CenterpointAppConfig, oAWG, new ConfigurationSessionPerformanceInfo(), this.Handle, null, false, null, null, null), ConfigurationSessionContexts.QuotingProducts, null, oLimitation);
+                false, -1, true, false, false, this.m_bReadOnly, this.CenterpointAppObject, ProgrammingPoints, null, null, this.CenterpointAppConfig, oAWG, new ConfigurationSessionPerformanceInfo(), this.Handle, null, false, null, null, null), ConfigurationSessionContexts.EditLine, null, oLimitation);
 		}
 
 		private object CreateGraphicOrClassicDEC(AWindowGroup oAWG, string FormTitle, Limitations oLimitation)

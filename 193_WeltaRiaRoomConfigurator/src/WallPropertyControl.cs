@@ -350,7 +350,7 @@ namespace WeltaRia.RoomConfigurator
         private PropAttributeItem AddDimension(Dimension d)
         {
             string sValue = string.Empty;
-            PropAttributeType PAT = PropAttributeType.TextBox;
+            PropAttributeType PAT = PropAttributeType.EditText;
             ArrayList aAnswers = new ArrayList();
             switch ((d.QuestionType))
             {
@@ -372,7 +372,7 @@ namespace WeltaRia.RoomConfigurator
                 // Extended list names go through the same front-end conversion as numbers, while
                 // true/false names below are shown unchanged. Hidden answers are never offered.
                 case QuestionTypes.ListExtended:
-                    PAT = PropAttributeType.ComboBox;
+                    PAT = PropAttributeType.DropList;
                     foreach (Answer ans in d.Answers)
                     {
                         if (ans.Visible)
@@ -395,7 +395,7 @@ namespace WeltaRia.RoomConfigurator
                     }
                     break;
                 case QuestionTypes.ListTrueFalse:
-                    PAT = PropAttributeType.ComboBox;
+                    PAT = PropAttributeType.DropList;
                     if (d.CurrentAnswer != null)
                     {
                         sValue = d.CurrentAnswer.DisplayName;

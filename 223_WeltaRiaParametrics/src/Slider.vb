@@ -299,14 +299,14 @@ Public Class Slider
                     plLeft.AddPrime(DrawRectangleRegen(Primes.PrimeFill.Solid, _
                         aStartXR(iGlassR), aStartYR(iGlassR), aEndXR(iGlassR) - aStartXR(iGlassR), _
                         aEndYR(iGlassR) - aStartYR(iGlassR), aBaseColor))
-                    plLeftDO.AddPrime(DrawRectangleRegen(Primes.PrimeFill.Outline, _
+                    plLeftDO.AddPrime(DrawRectangleRegen(Primes.PrimeFill.None, _
                         aDOStartXR(iGlassR), aDOStartYR(iGlassR), aDOEndXR(iGlassR) - aDOStartXR(iGlassR), _
                         aDOEndYR(iGlassR) - aDOStartYR(iGlassR), aBaseColor))
                 Else
                     plRight.AddPrime(DrawRectangleRegen(Primes.PrimeFill.Solid, _
                         aStartXR(iGlassR), aStartYR(iGlassR), aEndXR(iGlassR) - aStartXR(iGlassR), _
                         aEndYR(iGlassR) - aStartYR(iGlassR), aBaseColor))
-                    plRightDO.AddPrime(DrawRectangleRegen(Primes.PrimeFill.Outline, _
+                    plRightDO.AddPrime(DrawRectangleRegen(Primes.PrimeFill.None, _
                         aDOStartXR(iGlassR), aDOStartYR(iGlassR), aDOEndXR(iGlassR) - aDOStartXR(iGlassR), _
                         aDOEndYR(iGlassR) - aDOStartYR(iGlassR), aBaseColor))
                 End If
@@ -448,7 +448,7 @@ Public Class Slider
         x.AddPrime(New Primes.DrawDimensionLine( _
             StartX, StartY, _
             EndX, EndY, 0, _
-            PartCode, 14, Color.White, "Arial", 0, Primes.DimensionOrientation.eOnHeight, False))
+            PartCode, 14, Color.White, "Arial", 0, Primes.DimensionOrientation.Vertical, False))
     End Sub
     Private Sub AddText(ByVal StartX As Single, ByVal StartY As Single, ByVal EndX As Single, ByVal EndY As Single, _
             ByVal Text As String, ByVal TextSize As Integer, _
@@ -456,7 +456,7 @@ Public Class Slider
         x.AddPrime(New Primes.DrawDimensionLine( _
             StartX, StartY, _
             EndX, EndY, 0, _
-            Text, TextSize, Color.White, "Arial", 0, Primes.DimensionOrientation.eOnHeight, False))
+            Text, TextSize, Color.White, "Arial", 0, Primes.DimensionOrientation.Vertical, False))
     End Sub
     Private Sub AddTextWithFontStyle(ByVal StartX As Single, ByVal StartY As Single, ByVal EndX As Single, ByVal EndY As Single, _
        ByVal Text As String, ByVal TextSize As Integer, ByVal aFontStyle As FontStyle, _
@@ -464,7 +464,7 @@ Public Class Slider
         x.AddPrime(New Primes.DrawDimensionLine( _
             StartX, StartY, _
             EndX, EndY, 0, _
-            Text, TextSize, Color.White, "Arial", aFontStyle, Primes.DimensionOrientation.eOnHeight, False))
+            Text, TextSize, Color.White, "Arial", aFontStyle, Primes.DimensionOrientation.Vertical, False))
     End Sub
 
     ''' <summary>

@@ -59,7 +59,7 @@ Partial Public MustInherit Class AAdvacnedDrawingParametric
         Me.oAssignedMull = Nothing
         Me.oAssignedMullID = Guid.Empty
         Me.oDimensionReportingSettings = Nothing
-        Me.oFillStyle = PrimeFill.NotSpecified
+        Me.oFillStyle = PrimeFill.None
         Me.bCloseShape = True
         Me.bAutoGenerateComponents = False
         Me.oAssignedOffsetSettings = New OffsetSettings

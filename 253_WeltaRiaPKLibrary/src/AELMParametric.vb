@@ -288,7 +288,7 @@ Public MustInherit Class AELMParametric
             End If
             ' The same offset vector is added to both ends, so the dimension line stays parallel
             ' to the length reference line.
-            oLayerContainer.AddPrime(New DrawDimensionLine(Me.LengthReferenceLine.StartPoint.X + dOffset * Math.Cos(dRotationAngle + (Math.PI / 2)), Me.LengthReferenceLine.StartPoint.Y + dOffset * Math.Sin(dRotationAngle + (Math.PI / 2)), Me.LengthReferenceLine.EndPoint.X + dOffset * Math.Cos(dRotationAngle + (Math.PI / 2)), Me.LengthReferenceLine.EndPoint.Y + dOffset * Math.Sin(dRotationAngle + (Math.PI / 2)), dRotationAngle, dText, 10, Color.White, "Arial", 0, DimensionOrientation.AlongTheObject, True))
+            oLayerContainer.AddPrime(New DrawDimensionLine(Me.LengthReferenceLine.StartPoint.X + dOffset * Math.Cos(dRotationAngle + (Math.PI / 2)), Me.LengthReferenceLine.StartPoint.Y + dOffset * Math.Sin(dRotationAngle + (Math.PI / 2)), Me.LengthReferenceLine.EndPoint.X + dOffset * Math.Cos(dRotationAngle + (Math.PI / 2)), Me.LengthReferenceLine.EndPoint.Y + dOffset * Math.Sin(dRotationAngle + (Math.PI / 2)), dRotationAngle, dText, 10, Color.White, "Arial", 0, DimensionOrientation.Angle, True))
         End If
 
         oArrayList.Add(oLayerContainer)

@@ -484,7 +484,7 @@ Partial Public Class SharedLibrary
                 Dim LineSeg As LineSegment
                 Dim RadiusSeg As RadiusSegment
                 Select Case outerPrimes(ct).PrimeType
-                    Case PrimeTypes.Line
+                    Case PrimeTypes.DrawLine
                         With CType(outerPrimes(ct), DrawLine)
                             CompSegs(ct).Seg = New LineSegment(.X1, .Y1, .X2, .Y2)
                             ' Ends within 1/64 of the same X count as vertical, and within 1/64 of
@@ -508,7 +508,7 @@ Partial Public Class SharedLibrary
                             End If
                         End With
 
-                    Case PrimeTypes.Arc
+                    Case PrimeTypes.DrawArc
                         With CType(outerPrimes(ct), DrawArc)
                             Dim Radius As Single = CSng(.Width / 2)
                             ' A negative Group reverses the arc. The start moves to start plus

@@ -558,7 +558,7 @@ Public Class EyebrowFrench
                 ' Change the prime type to 
                 ' filled (transparent) glass
                 '----------------------------
-                oGlassPrimes = DorroTo.RenderControl.Primes.PrimeFill.GlassDayLight
+                oGlassPrimes = DorroTo.RenderControl.Primes.PrimeFill.Window
 
                 '----------------------------
                 ' instantiate a new glass region

@@ -45,7 +45,7 @@ Partial Public Class WindowDrawing
 
         Select Case DimOrientation
             Case DimOrient.Aligned
-                lineOrient = Controls.RenderControl.Primes.DimensionOrientation.Aligned
+                lineOrient = Controls.RenderControl.Primes.DimensionOrientation.Angle
             Case DimOrient.Horizontal
                 lineOrient = Controls.RenderControl.Primes.DimensionOrientation.Horizontal
             Case DimOrient.Vertical

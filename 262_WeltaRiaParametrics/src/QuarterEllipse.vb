@@ -229,7 +229,7 @@ Public Class QuarterEllipse
             If lDOReached Then
                 lInternalPrimFill = PrimeFill.Filled
             Else
-                lInternalPrimFill = PrimeFill.Outline
+                lInternalPrimFill = PrimeFill.None
             End If
 
             lDrawRegion = New DrawRegion(lInternalPrimFill)
@@ -442,7 +442,7 @@ Public Class QuarterEllipse
                     Next
                     lLayerContainer.AddPrime(lDrawRegion)
                 ElseIf lStileReached Then
-                    lDrawRegion = New DrawRegion(PrimeFill.Outline)
+                    lDrawRegion = New DrawRegion(PrimeFill.None)
                     For Each lCurveSeg In lDoBCurrentGlass.GlassSegments
                         lDrawRegion.AddLine(lCurveSeg.StartX, lCurveSeg.StartY, lCurveSeg.EndX, lCurveSeg.EndY)
                     Next

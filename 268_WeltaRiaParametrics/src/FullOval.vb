@@ -82,7 +82,7 @@ Public Class FullOval
             If bFoundDOStart Then
                 glassPrimeFill = DorroTo.RenderControl.Primes.PrimeFill.DaylightOpening
             Else
-                glassPrimeFill = DorroTo.RenderControl.Primes.PrimeFill.Glass
+                glassPrimeFill = DorroTo.RenderControl.Primes.PrimeFill.Window
             End If
             oGReg = New DrawRegion(glassPrimeFill)
 

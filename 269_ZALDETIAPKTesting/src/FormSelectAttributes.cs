@@ -174,11 +174,11 @@ namespace ZALDETIA.PKTesting
                      question.QuestionType == WeltaRia.QuestionTypes.MultiChoiceNumeric)
                   {
                      cAE.Type = m_bAllowMultipleSelections ? DorroTo.PropControl.PropAttributeType.DropDownCheckBox :
-                                                             DorroTo.PropControl.PropAttributeType.ComboBox;
+                                                             DorroTo.PropControl.PropAttributeType.DropList;
                   }
                   else
                   {
-                     cAE.Type = DorroTo.PropControl.PropAttributeType.TextBox;
+                     cAE.Type = DorroTo.PropControl.PropAttributeType.EditText;
                   }
                   cAE.BackGroundColor = question.Color;
                   // add the no change answers to the list
@@ -258,7 +258,7 @@ namespace ZALDETIA.PKTesting
                string sPrefAnswer = string.IsNullOrEmpty(oP.OverrideQuestionAnswerName) ? oP.AnswerName : oP.OverrideQuestionAnswerName;
 
                cAE = new DorroTo.PropControl.PropAttributeItem(sPrefName, sPrefAnswer);
-               cAE.Type = DorroTo.PropControl.PropAttributeType.TextBox;
+               cAE.Type = DorroTo.PropControl.PropAttributeType.EditText;
                cAE.Locked = true;
                unprocessedAttributeCategory.AttributePropItems.Add(cAE);
             }

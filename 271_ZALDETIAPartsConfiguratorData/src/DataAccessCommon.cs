@@ -336,7 +336,7 @@ namespace ZALDETIA.PartsConfigurator.Data
 		public static string ParentRestrictionForTree(PartTreeNode parent)
 		{
 			string sPredicate;
-			if (parent.Type == PartTreeNodeType.Root)
+			if (parent.Type == PartTreeNodeType.PartBrowserRoot)
 				sPredicate = " Type = 1";
 			else if (parent.HiddenSiblings == null || parent.HiddenSiblings.Count == 0)
 				sPredicate = " ParentID = " + parent.ID.ToString();
@@ -357,7 +357,7 @@ namespace ZALDETIA.PartsConfigurator.Data
 		public static string ParentRestrictionForParts(PartTreeNode parent)
 		{
 			string sPredicate;
-			if (parent.Type == PartTreeNodeType.Root)
+			if (parent.Type == PartTreeNodeType.PartBrowserRoot)
 				sPredicate = " 0 = 1";
 			else
 			{
@@ -458,7 +458,7 @@ namespace ZALDETIA.PartsConfigurator.Data
 			List<PartTreeNode> nodes = new List<PartTreeNode>();
 			while (reader.Read())
 			{
-				PartTreeNode node = new PartTreeNode(PartTreeNodeType.Node, dbInfo.AdditionalDatabaseID);
+				PartTreeNode node = new PartTreeNode(PartTreeNodeType.Normal, dbInfo.AdditionalDatabaseID);
 				node.ID = (int)reader["ID"];
 				node.Label = (string)reader["Label"];
 				node.ParentID = Convert.ToInt32(reader["ParentID"]);

@@ -692,13 +692,13 @@ namespace ZALDETIA.PartsConfigurator.Data
                 {
                     // With no ClientID, the stock option has no effect and no client filtering is
                     // applied.
-                    if( options.ClientID.HasValue && options.StockOption == StockItemSearchOption.StockOnly)
+                    if( options.ClientID.HasValue && options.StockOption == StockItemSearchOption.Stock)
                     {
                         WhereBase += " AND (Parts.ID IN (SELECT PartID FROM PartsToClients WHERE ClientID = @ClientID AND (PartType IS NULL OR NOT(PartType = @NonStockPartType)))) ";
                     }
-                    else if(options.ClientID.HasValue && options.StockOption == StockItemSearchOption.NonStockOnly)
+                    else if(options.ClientID.HasValue && options.StockOption == StockItemSearchOption.NonStock)
                     { 
-                        // NonStockOnly: parts the client links as non-stock, or, when a master
+                        // NonStock: parts the client links as non-stock, or, when a master
                         // client exists, parts the master links that the client has no link to at
                         // all.
                         WhereBase += " AND (Parts.ID IN (SELECT PartID FROM PartsToClients WHERE ClientID = @ClientID AND PartType = @NonStockPartType)" ;
@@ -710,7 +710,7 @@ namespace ZALDETIA.PartsConfigurator.Data
                         }
                         WhereBase += " ) ";
                     }
-                    else if(options.ClientID.HasValue && options.StockOption == StockItemSearchOption.StockAndNonStock)
+                    else if(options.ClientID.HasValue && options.StockOption == StockItemSearchOption.Both)
                     {
                         WhereBase += " AND (Parts.ID IN (SELECT PartID FROM PartsToClients WHERE ClientID = @ClientID) ";
                         //if we have a master client, append the part id result from that client, else append nothing in this case

@@ -741,7 +741,7 @@ namespace ZALDETIA.PartsConfigurator.Data
                                     // When a client is given, every returned row is marked
                                     // Stocked, including rows that matched only through the master
                                     // client.
-                                    lastPart.PartType = PartType.Stocked;
+                                    lastPart.PartType = PartType.Stock;
                                 }
 
                                 // The PKBrandID column is selected only when hasPKBrand is true.
@@ -856,12 +856,12 @@ namespace ZALDETIA.PartsConfigurator.Data
                    
                     switch (options.StockOption)
                     {
-                        case StockItemSearchOption.ClientsOnlyShowStockItems:
+                        case StockItemSearchOption.Stock:
                             // Only parts the client holds with a stock type, meaning a NULL
                             // PartType or anything other than the non-stock type.
                             sWhere += " AND (Parts.ID IN (SELECT PartID FROM PartsToClients WHERE ClientID = @ClientID AND (PartType IS NULL OR NOT(PartType = @NonStockPartType)))) ";
                             break;
-                        case StockItemSearchOption.ClientsOnlyShowNonStockItems:
+                        case StockItemSearchOption.NonStock:
                             // Parts the client holds as non-stock. When there is a master client,
                             // this also includes master-client parts that the client has no link
                             // to at all. The closing parenthesis is appended after the if, so both

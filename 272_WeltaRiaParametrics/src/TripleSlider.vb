@@ -213,7 +213,7 @@ Public Class TripleSlider
         'Draw frame----------------------------------------------------------------------------------------------------
         frameLayerContainer = New LayerContainer("Outside Frame")
         ' The outer frame outline is appended before any other layer.
-        frameLayerContainer.AddPrime(DrawRectangleRegen(PrimeFill.fillNone, FrameStartX, FrameStartY, FrameWidth, FrameHeight, BaseColor))
+        frameLayerContainer.AddPrime(DrawRectangleRegen(PrimeFill.None, FrameStartX, FrameStartY, FrameWidth, FrameHeight, BaseColor))
         oALLayers.Add(frameLayerContainer)
 
         'Inside frame
@@ -233,7 +233,7 @@ Public Class TripleSlider
                 DetailEndY = FrameStartY + FrameHeight - m_AL("Additional Detail " & CStr(DetailCt) & " Head Offset").f
 
                 '.......................................Frame...........................................
-                frameLayerContainer.AddPrime(DrawRectangleRegen(PrimeFill.fillNone, DetailStartX, DetailStartY, DetailEndX - DetailStartX, DetailEndY - DetailStartY, BaseColor))
+                frameLayerContainer.AddPrime(DrawRectangleRegen(PrimeFill.None, DetailStartX, DetailStartY, DetailEndX - DetailStartX, DetailEndY - DetailStartY, BaseColor))
             ElseIf InStr(m_AL("Additional Detail " & CStr(DetailCt) & " Type").sB, "Daylight") > 0 Then
                 '...............................Window drawing to spec information.................
                 If InStr(m_AL("Additional Detail " & CStr(DetailCt) & " Type").sB, "1") > 0 Then
@@ -250,7 +250,7 @@ Public Class TripleSlider
                 DOEndX = AllDOStartXs(n) + m_AL("Additional Detail " & CStr(DetailCt) & " Side Offset").f
                 DOEndY = AllDOStartXs(n) + m_AL("Additional Detail " & CStr(DetailCt) & " Head Offset").f
 
-                frameLayerContainer.AddPrime(DrawRectangleRegen(PrimeFill.fillNone, DOStartX, DOStartY, DOEndX - DOStartX, DOEndY - DOStartY, BaseColor))
+                frameLayerContainer.AddPrime(DrawRectangleRegen(PrimeFill.None, DOStartX, DOStartY, DOEndX - DOStartX, DOEndY - DOStartY, BaseColor))
             Else
                 'The type is based on interlock location, start with horizontal offset
                 If Not DetailStartY > 0 Then
@@ -317,19 +317,19 @@ Public Class TripleSlider
             'Draw glass
             Select Case DetailCt
                 Case 0
-                    LEFTGlasslayer.AddPrime(DrawRectangleRegen(PrimeFill.fillNone, StartXs(DetailCt), StartYs(DetailCt), _
+                    LEFTGlasslayer.AddPrime(DrawRectangleRegen(PrimeFill.None, StartXs(DetailCt), StartYs(DetailCt), _
                                                   EndXs(DetailCt) - StartXs(DetailCt), EndYs(DetailCt) - StartYs(DetailCt), BaseColor))
                     'Draw DO
                     LeftDaylightOpeninglayer.AddPrime(DrawRectangleRegen(PrimeFill.fillAround, AllDOStartXs(DetailCt), AllDOStartYs(DetailCt), _
                                                     AllDOEndXs(DetailCt) - AllDOStartXs(DetailCt), AllDOEndYs(DetailCt) - AllDOStartYs(DetailCt), BaseColor))
                 Case 1
-                    CenterGlasslayer.AddPrime(DrawRectangleRegen(PrimeFill.fillNone, StartXs(DetailCt), StartYs(DetailCt), _
+                    CenterGlasslayer.AddPrime(DrawRectangleRegen(PrimeFill.None, StartXs(DetailCt), StartYs(DetailCt), _
                                                   EndXs(DetailCt) - StartXs(DetailCt), EndYs(DetailCt) - StartYs(DetailCt), BaseColor))
                     'Draw DO
                     CenterDaylightOpeninglayer.AddPrime(DrawRectangleRegen(PrimeFill.fillAround, AllDOStartXs(DetailCt), AllDOStartYs(DetailCt), _
                                                     AllDOEndXs(DetailCt) - AllDOStartXs(DetailCt), AllDOEndYs(DetailCt) - AllDOStartYs(DetailCt), BaseColor))
                 Case 2
-                    RightGlasslayer.AddPrime(DrawRectangleRegen(PrimeFill.fillNone, StartXs(DetailCt), StartYs(DetailCt), _
+                    RightGlasslayer.AddPrime(DrawRectangleRegen(PrimeFill.None, StartXs(DetailCt), StartYs(DetailCt), _
                                                   EndXs(DetailCt) - StartXs(DetailCt), EndYs(DetailCt) - StartYs(DetailCt), BaseColor))
                     'Draw DO
                     RightDaylightOpeninglayer.AddPrime(DrawRectangleRegen(PrimeFill.fillAround, AllDOStartXs(DetailCt), AllDOStartYs(DetailCt), _

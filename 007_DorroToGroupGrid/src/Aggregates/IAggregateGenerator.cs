@@ -19,8 +19,7 @@ namespace DorroTo.GroupGrid.Aggregates
         YesNoAll,
         YesNoAny,
         // The names the view library's grid adapters (075) use; those with no aggregate here show none.
-        PercentAll, PercentGroup, CountDistinct, SumDistinct, CalculateFromAggregates, Median,
-        Min = NumericMin, Max = NumericMax, Average = NumericAverage, Sum = NumericSum
+        PercentAll, PercentGroup, CountDistinct, SumDistinct, CalculateFromAggregates, Median
     }
 
     /// <summary>

@@ -6,13 +6,7 @@ namespace DorroTo.RenderControl.Primes {
         Vertical,
         Horizontal,
         Angle,
-        // The parametric shapes' name for a dimension along the height.
-        eOnHeight = Vertical,
         // Members the PK libraries name (appended).
-        RadiusDiameter = 3,
-        // A dimension along the object: drawn at its angle.
-        AlongTheObject = Angle,
-        Angled = Angle,
-        Aligned = Angle
+        RadiusDiameter = 3
     }
 }

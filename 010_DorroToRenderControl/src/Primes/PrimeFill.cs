@@ -9,27 +9,14 @@ namespace DorroTo.RenderControl.Primes {
         Grille,
         SolidGrille,
         Dotted,
-        GrilleBarFill = Grille,
-        GrilleBarSolidHatch = SolidGrille,
-        nullBrush = None,
-        PrimeFill_0_SELECT_COLOR = None,
-        // The fills the parametric shapes name (appended), each the fill it draws as: none (an outline), the
-        // window's glass fill, a hatch, a solid fill, a dotted one.
-        Clear = None, DoNotFill = None, DrawNoFill = None, UNFILLED = None, fillNone = None, noFill = None,
-        pfFalse = None, Outline = None, Open = None, Transparent = None, fillAround = None, DaylightOpeningDiamond = None,
-        Fill = Window, Filled = Window, DrawFill = Window, DrawBoth = Window, pfTrue = Window, Gradient = Window,
-        Color = Window, Opaque = Window, Translucent = Window, Region = Window, AutoDetect = Window,
-        GlassDayLight = Window, GlassAreaDiamond = Window,
-        Hatch = Mull, Hatch1 = Mull, HatchOnly = Mull, HatchPattern = Mull, DoubleHatch = Mull,
-        Solid = SolidGrille, fillSolid = SolidGrille, SolidAndFrameBlank = SolidGrille, SolidAndFrameBlankDO = SolidGrille,
-        Grainy = Dotted, Sketch = Dotted, ScreeningUsingBackchannel = Dotted,
-        Cutout = None, DaylightOpening = None, Glass = Window, Black = Mull, Blue = Window, Red = SolidGrille,
-        Solid_Hatch = SolidGrille,
-        // The PK libraries name these (appended): no fill given, and a fill of their own (drawn as the glass fill).
-        NotSpecified = None, CUSTOM = Window,
         // Members the PK libraries name (appended).
         VBPTransp = 57,
-        // The C# parametric shapes name these (appended): an outline, and the filled (glass) opening.
-        Empty = None, Positive = Window,
+        // The fills the parametric shapes and the PK libraries name (appended) that are none of the above: a fill,
+        // gradient, colour, opacity, hatch, solid or texture of their own, and the daylight opening and cutout regions.
+        // GetFillBrush has no brush for them: they draw with no fill.
+        Fill, Filled, DrawFill, DrawBoth, pfTrue, Gradient, Color, Opaque, Translucent, Region, AutoDetect, Blue, CUSTOM,
+        Positive, Grainy, Sketch, ScreeningUsingBackchannel, Hatch, Hatch1, HatchOnly, HatchPattern, DoubleHatch, Black,
+        fillAround, DaylightOpeningDiamond, Cutout, DaylightOpening, SolidAndFrameBlank, Solid, fillSolid,
+        SolidAndFrameBlankDO, Red, Solid_Hatch
     }
 }

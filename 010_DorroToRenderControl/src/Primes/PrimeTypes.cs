@@ -14,8 +14,6 @@ namespace DorroTo.RenderControl.Primes {
         DrawRegion,
         DrawText,
         DrawImage,
-        Draw3DMesh,
-        // The PK libraries' names for the same primes (appended).
-        Region = DrawRegion, Line = DrawLine, Arc = DrawArc, Rectangle = DrawRectangle
+        Draw3DMesh
     }
 }

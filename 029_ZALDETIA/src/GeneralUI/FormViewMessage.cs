@@ -100,7 +100,7 @@ namespace ZALDETIA.GeneralUI
             Warning,
             Error,
             // Named by 009 (WeltaRia.ClientApplication).
-            Exclamation = Warning, None
+            None
         }
 
         //allows the buttons to be hidden

@@ -312,7 +312,7 @@ namespace ZALDETIA.GeneralUI
                     {
                         case FieldType.DateTime:
                             oItem = new PropAttributeItem(oField.DisplayText, "");
-                            oItem.Type = PropAttributeType.Date;
+                            oItem.Type = PropAttributeType.DateTimeRange;
                             oItem.ID = Guid.NewGuid();
                             // Each rebuild gives the field a fresh ID that matches its grid item,
                             // and OnPropChangedMe finds the field again by that ID, so both
@@ -326,14 +326,14 @@ namespace ZALDETIA.GeneralUI
                             break;
                         case FieldType.Integer:
                             oItem = new PropAttributeItem(oField.DisplayText, "");
-                            oItem.Type = PropAttributeType.Integer;
+                            oItem.Type = PropAttributeType.EditText;
                             oItem.ID = Guid.NewGuid();
                             oField.ID = oItem.ID;
                             propctlSearch.AddCategoryAttribute(guidCategory, ref oItem);
                             break;
                         case FieldType.Boolean:
                             oItem = new PropAttributeItem(oField.DisplayText, "");
-                            oItem.Type = PropAttributeType.Combo;
+                            oItem.Type = PropAttributeType.DropList;
                             oItem.ID = Guid.NewGuid();
                             oField.ID = oItem.ID;
                             oItem.Values.Add("");
@@ -346,7 +346,7 @@ namespace ZALDETIA.GeneralUI
                         // the chosen text is stored as it is.
                         case FieldType.OrdersOnlyInverseBool:
                             oItem = new PropAttributeItem(oField.DisplayText, "");
-                            oItem.Type = PropAttributeType.Combo;
+                            oItem.Type = PropAttributeType.DropList;
                             oItem.ID = Guid.NewGuid();
                             oField.ID = oItem.ID;
                             oItem.Values.Add("");
@@ -361,11 +361,11 @@ namespace ZALDETIA.GeneralUI
                             // user picks from it or types free text.
                             if (!m_oUser.Manufacturer || m_oAppConfig.LoadClientsForQuoteSearch)
                             {
-                                oItem.Type = PropAttributeType.ComboPlus;
+                                oItem.Type = PropAttributeType.DropDown;
                             }
                             else
                             {
-                                oItem.Type = PropAttributeType.String;
+                                oItem.Type = PropAttributeType.EditText;
                             }
 
                             oItem.ID = Guid.NewGuid();
@@ -390,11 +390,11 @@ namespace ZALDETIA.GeneralUI
 
                             if (!m_oUser.Manufacturer || m_oAppConfig.LoadUsersForQuoteSearch)
                             {
-                                oItem.Type = PropAttributeType.ComboPlus;
+                                oItem.Type = PropAttributeType.DropDown;
                             }
                             else
                             {
-                                oItem.Type = PropAttributeType.String;
+                                oItem.Type = PropAttributeType.EditText;
                             }
 
                             oItem.ID = Guid.NewGuid();
@@ -417,7 +417,7 @@ namespace ZALDETIA.GeneralUI
                             if (oField.EnumType != null)
                             {
                                 oItem = new PropAttributeItem(oField.DisplayText, "");
-                                oItem.Type = PropAttributeType.Combo;
+                                oItem.Type = PropAttributeType.DropList;
                                 oItem.ID = Guid.NewGuid();
                                 oField.ID = oItem.ID;
                                 oItem.Values.Add("");
@@ -531,7 +531,7 @@ namespace ZALDETIA.GeneralUI
                             break;
                         default:
                             oItem = new PropAttributeItem(oField.DisplayText, "");
-                            oItem.Type = PropAttributeType.String;
+                            oItem.Type = PropAttributeType.EditText;
                             oItem.ID = Guid.NewGuid();
                             oField.ID = oItem.ID;
                             propctlSearch.AddCategoryAttribute(guidCategory, ref oItem);

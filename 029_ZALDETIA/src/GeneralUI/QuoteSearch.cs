@@ -699,7 +699,7 @@ namespace ZALDETIA.GeneralUI
 
 						//init status display
 						pAttribute = new PropAttributeItem(field.DisplayText, "");
-						pAttribute.Type = PropAttributeType.TextSelect;
+						pAttribute.Type = PropAttributeType.DropDown;
 						SetCommonFieldValues(pAttribute, field);
 						pAttribute.Values.Add("");
 						
@@ -785,14 +785,14 @@ namespace ZALDETIA.GeneralUI
 						alClients = AdvancedSearch.Clients;
 						
 						pAttribute = new PropAttributeItem(field.DisplayText, "");
-						pAttribute.Type = PropAttributeType.General;
+						pAttribute.Type = PropAttributeType.EditText;
 
 						//Change presentation from general text to picklist if it is standalone
 						if (!AppObject.User.Manufacturer || AppConfig.LoadClientsForQuoteSearch)
 						{
 							if (alClients != null && alClients.Count > 0)
 							{
-								pAttribute.Type = PropAttributeType.PickList;
+								pAttribute.Type = PropAttributeType.DropList;
 							}
 						}
 						SetCommonFieldValues(pAttribute, field);
@@ -820,7 +820,7 @@ namespace ZALDETIA.GeneralUI
 						|| checkBoxArchive.Checked == false)
 					{
 						pAttribute = new PropAttributeItem(field.DisplayText, "");
-						pAttribute.Type = PropAttributeType.PickList;
+						pAttribute.Type = PropAttributeType.DropList;
 						SetCommonFieldValues(pAttribute, field);
 						if (m_oVendorDictionary != null && m_oVendorDictionary.Count > 0)
 						{
@@ -839,21 +839,21 @@ namespace ZALDETIA.GeneralUI
 
 						pAttribute = new PropAttributeItem(field.DisplayText, "");
                         if (this.checkBoxArchive.Checked){
-                          pAttribute.Type = PropAttributeType.TextSelect;
+                          pAttribute.Type = PropAttributeType.DropDown;
                         }
 						else{
                           if (!AppObject.User.Manufacturer || AppConfig.LoadUsersForQuoteSearch)
                           {
                               if (alUsers != null && alUsers.Count > 0)
                               {
-                                  pAttribute.Type = PropAttributeType.PickList;
+                                  pAttribute.Type = PropAttributeType.DropList;
                               }
                               else{
-                                pAttribute.Type = PropAttributeType.General;
+                                pAttribute.Type = PropAttributeType.EditText;
                               }
                           }
                           else{
-                              pAttribute.Type = PropAttributeType.General;
+                              pAttribute.Type = PropAttributeType.EditText;
                           }
                         }
                         SetCommonFieldValues(pAttribute, field);
@@ -879,7 +879,7 @@ namespace ZALDETIA.GeneralUI
 						|| checkBoxArchive.Checked == false)
 					{
 						pAttribute = new PropAttributeItem(field.DisplayText, "");
-						pAttribute.Type = PropAttributeType.TextSelect;
+						pAttribute.Type = PropAttributeType.DropDown;
 						SetCommonFieldValues(pAttribute, field);
 
 						alJDECustomerNumbers = AdvancedSearch.ExtraField1;
@@ -907,7 +907,7 @@ namespace ZALDETIA.GeneralUI
 						|| checkBoxArchive.Checked == false)
 					{
 						pAttribute = new PropAttributeItem(field.DisplayText, "");
-						pAttribute.Type = PropAttributeType.TextSelect;
+						pAttribute.Type = PropAttributeType.DropDown;
 						SetCommonFieldValues(pAttribute, field);
 
 						alDASCustShippingNumbers = AdvancedSearch.ExtraField1;
@@ -936,7 +936,7 @@ namespace ZALDETIA.GeneralUI
 						|| checkBoxArchive.Checked == false)
 					{
 						pAttribute = new PropAttributeItem(field.DisplayText, "");
-						pAttribute.Type = PropAttributeType.General;
+						pAttribute.Type = PropAttributeType.EditText;
 						SetCommonFieldValues(pAttribute, field);
 
 						alClientsIntegrationID = AdvancedSearch.ExtraField2;
@@ -963,7 +963,7 @@ namespace ZALDETIA.GeneralUI
                         || checkBoxArchive.Checked == false)
                     {
                         pAttribute = new PropAttributeItem(field.DisplayText, "");
-                        pAttribute.Type = PropAttributeType.General;
+                        pAttribute.Type = PropAttributeType.EditText;
                         SetCommonFieldValues(pAttribute, field);
 
                         alClientsIntegrationID2 = AdvancedSearch.ExtraField3;
@@ -991,7 +991,7 @@ namespace ZALDETIA.GeneralUI
                         || checkBoxArchive.Checked == false)
                     {
                         pAttribute = new PropAttributeItem(field.DisplayText, "");
-                        pAttribute.Type = PropAttributeType.General;
+                        pAttribute.Type = PropAttributeType.EditText;
                         SetCommonFieldValues(pAttribute, field);
                         bDidAddSearchField = true;
                     }
@@ -1002,7 +1002,7 @@ namespace ZALDETIA.GeneralUI
                         || checkBoxArchive.Checked == false)
                     {
                         pAttribute = new PropAttributeItem(field.DisplayText, "");
-                        pAttribute.Type = PropAttributeType.General;
+                        pAttribute.Type = PropAttributeType.EditText;
                         SetCommonFieldValues(pAttribute, field);
                         bDidAddSearchField = true;
                     }
@@ -1015,7 +1015,7 @@ namespace ZALDETIA.GeneralUI
                         || checkBoxArchive.Checked == false)
                         {
                             pAttribute = new PropAttributeItem(field.DisplayText, "");
-                            pAttribute.Type = PropAttributeType.DateTime;
+                            pAttribute.Type = PropAttributeType.DateTimeRange;
                             SetCommonFieldValues(pAttribute, field);
                             DateTime oDateTime = DateTime.Now;
                             pAttribute.Values.Add(oDateTime);
@@ -1029,7 +1029,7 @@ namespace ZALDETIA.GeneralUI
 						|| checkBoxArchive.Checked == false)
 					{
 						pAttribute = new PropAttributeItem(field.DisplayText, "");
-						pAttribute.Type = PropAttributeType.Date;
+						pAttribute.Type = PropAttributeType.DateTimeRange;
 						SetCommonFieldValues(pAttribute, field);
 						bDidAddSearchField = true;
 					}
@@ -1045,7 +1045,7 @@ namespace ZALDETIA.GeneralUI
 						}
 
 						pAttribute = new PropAttributeItem(field.DisplayText, "");
-						pAttribute.Type = PropAttributeType.General;
+						pAttribute.Type = PropAttributeType.EditText;
 						SetCommonFieldValues(pAttribute, field);
 						bDidAddSearchField = true;
 					}
@@ -1061,7 +1061,7 @@ namespace ZALDETIA.GeneralUI
                         }
 
                         pAttribute = new PropAttributeItem(field.DisplayText, "");
-                        pAttribute.Type = PropAttributeType.General;
+                        pAttribute.Type = PropAttributeType.EditText;
                         SetCommonFieldValues(pAttribute, field);
                         bDidAddSearchField = true;
                     }
@@ -1078,7 +1078,7 @@ namespace ZALDETIA.GeneralUI
 
                         //init status display
                         pAttribute = new PropAttributeItem(field.DisplayText, "");
-                        pAttribute.Type = PropAttributeType.TextSelect;
+                        pAttribute.Type = PropAttributeType.DropDown;
                         SetCommonFieldValues(pAttribute, field);
                         pAttribute.Values.Clear();
                         pAttribute.Values.Add("");
@@ -1101,7 +1101,7 @@ namespace ZALDETIA.GeneralUI
 						|| checkBoxArchive.Checked == false)
 					{
 						pAttribute = new PropAttributeItem(field.DisplayText, "");
-						pAttribute.Type = PropAttributeType.PickList;
+						pAttribute.Type = PropAttributeType.DropList;
 						SetCommonFieldValues(pAttribute, field);
 
 						// These "Yes"/"No" strings reach the search object unchanged, since
@@ -1125,7 +1125,7 @@ namespace ZALDETIA.GeneralUI
 						if (AppConfig.LoadSalesRepsForQuoteSearch)
 						{
 							// Provide select box like ClientID control
-							pAttribute.Type = PropAttributeType.PickList;
+							pAttribute.Type = PropAttributeType.DropList;
 							pAttribute.Values.Add(String.Empty);
 							foreach (CommonLibrary.NameValue.NameGUID salesRep in AdvancedSearch.SalesReps)
 							{
@@ -1135,7 +1135,7 @@ namespace ZALDETIA.GeneralUI
 						}
 						else
                     {
-                        pAttribute.Type = PropAttributeType.General;
+                        pAttribute.Type = PropAttributeType.EditText;
 						}
                     
 
@@ -1186,7 +1186,7 @@ namespace ZALDETIA.GeneralUI
 							pAttribute = new PropAttributeItem(field.DisplayText, string.Empty);
 							SetCommonFieldValues(pAttribute, field);
 
-							pAttribute.Type = PropAttributeType.PickList;
+							pAttribute.Type = PropAttributeType.DropList;
 							pAttribute.Values.Add(string.Empty);
 
 							foreach (TwoStepCompanyData CompanyName in m_lAvailableTwoStepCompanies)
@@ -1208,7 +1208,7 @@ namespace ZALDETIA.GeneralUI
 						|| checkBoxArchive.Checked == false)
 					{
 						pAttribute = new PropAttributeItem(field.DisplayText, "");
-						pAttribute.Type = PropAttributeType.TextSelect;
+						pAttribute.Type = PropAttributeType.DropDown;
 						SetCommonFieldValues(pAttribute, field);
 						pAttribute.Values.Add( "");
 						foreach (ChildQuoteTypes childQuoteType in Enum.GetValues(typeof(ChildQuoteTypes)))
@@ -1234,7 +1234,7 @@ namespace ZALDETIA.GeneralUI
 						|| checkBoxArchive.Checked == false)
 					{
 						pAttribute = new PropAttributeItem(field.DisplayText, "");
-						pAttribute.Type = PropAttributeType.General;
+						pAttribute.Type = PropAttributeType.EditText;
 						SetCommonFieldValues(pAttribute, field);
 						bDidAddSearchField = true;
 					}

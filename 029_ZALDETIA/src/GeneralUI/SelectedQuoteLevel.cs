@@ -4,8 +4,6 @@ namespace ZALDETIA.GeneralUI {
     /// </summary>
     public enum SelectedQuoteLevel { 
         Quote,
-        LineItem,
-        // Named by 009 (FormLISelect): the quote (header) and line levels under their names there.
-        HEADERDATA = Quote, LINE = LineItem
+        LineItem
     }
 }

@@ -262,7 +262,7 @@ namespace ZALDETIA.GeneralUI
 						{
 							case FieldType.DateTime:
 								oNewAttribute = new DorroTo.PropControl.PropAttributeItem(oField.DisplayText, "");
-								oNewAttribute.Type = DorroTo.PropControl.PropAttributeType.DateTime;
+								oNewAttribute.Type = DorroTo.PropControl.PropAttributeType.DateTimeRange;
 								oNewAttribute.ID = System.Guid.NewGuid();
 								oField.ID = oNewAttribute.ID;
 								// Date rows are prefilled with the current date and time.
@@ -271,7 +271,7 @@ namespace ZALDETIA.GeneralUI
 								break;
 							case FieldType.WBCTypeDesc:
 								oNewAttribute = new DorroTo.PropControl.PropAttributeItem(oField.DisplayText, "");
-								oNewAttribute.Type = DorroTo.PropControl.PropAttributeType.List;
+								oNewAttribute.Type = DorroTo.PropControl.PropAttributeType.DropList;
 								oNewAttribute.ID = System.Guid.NewGuid();
 								oField.ID = oNewAttribute.ID;
 
@@ -293,7 +293,7 @@ namespace ZALDETIA.GeneralUI
                                 break;
 							default:
 								oNewAttribute = new DorroTo.PropControl.PropAttributeItem(oField.DisplayText, "");
-								oNewAttribute.Type = DorroTo.PropControl.PropAttributeType.String;
+								oNewAttribute.Type = DorroTo.PropControl.PropAttributeType.EditText;
 								oNewAttribute.ID = System.Guid.NewGuid();
 								oField.ID = oNewAttribute.ID;
 								// Only plain fields tagged GeneralFields1 go to the Address tab.

@@ -504,7 +504,7 @@ namespace WeltaRia
 
             // Assessment lines are built with the combined screen even when the step configurator
             // would be chosen for new lines. The result is null or empty when nothing was built.
-            using (DECGraphic.CombinedProductSelectionAndDEC form = new DECGraphic.CombinedProductSelectionAndDEC(formState, ConfigurationSessionContexts.ConfigureLinesFromAssessment))
+            using (DECGraphic.CombinedProductSelectionAndDEC form = new DECGraphic.CombinedProductSelectionAndDEC(formState, ConfigurationSessionContexts.BuildFromAssessment))
             {
                 form.ShowDialog();
                 this.UpdateState(form, formState, true);
@@ -628,7 +628,7 @@ namespace WeltaRia
             if (this.UseStepConfigurator())
             {
                 formState.IsStepsConfigurator = true;
-                using (DECGraphic.Steps.StepsConfiguratorWindow form = new DECGraphic.Steps.StepsConfiguratorWindow(formState, ConfigurationSessionContexts.ConfigureLines))
+                using (DECGraphic.Steps.StepsConfiguratorWindow form = new DECGraphic.Steps.StepsConfiguratorWindow(formState, ConfigurationSessionContexts.NewLine))
                 {
                     // The quote-open progress dialog is closed just before the modal configurator
                     // appears, so it does not stay over or behind the form. This is done only if
@@ -651,7 +651,7 @@ namespace WeltaRia
                 this.InitializePartsForConfigurationSession(formState);
 
                 using (DECGraphic.CombinedProductSelectionAndDEC form = new DECGraphic.CombinedProductSelectionAndDEC(
-                    formState, ConfigurationSessionContexts.ConfigureLines))
+                    formState, ConfigurationSessionContexts.NewLine))
                 {
                     if (quoteOpenProgressDialog != null && quoteOpenProgressDialog.UICreated)
                     {
@@ -740,7 +740,7 @@ namespace WeltaRia
             if (this.UseStepConfigurator())
             {
                 formState.IsStepsConfigurator = true;
-                using (DECGraphic.Steps.StepsConfiguratorWindow form = new DECGraphic.Steps.StepsConfiguratorWindow(formState, ConfigurationSessionContexts.EditLines))
+                using (DECGraphic.Steps.StepsConfiguratorWindow form = new DECGraphic.Steps.StepsConfiguratorWindow(formState, ConfigurationSessionContexts.EditLine))
                 {
                     form.ShowDialog();
 
@@ -758,7 +758,7 @@ namespace WeltaRia
                 this.InitializePartsForConfigurationSession(formState);
 
                 using (DECGraphic.CombinedProductSelectionAndDEC form = new DECGraphic.CombinedProductSelectionAndDEC(
-                    formState, ConfigurationSessionContexts.EditLines))
+                    formState, ConfigurationSessionContexts.EditLine))
                 {
                     form.ShowDialog();
 

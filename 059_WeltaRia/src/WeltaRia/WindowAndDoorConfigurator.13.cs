@@ -289,7 +289,7 @@ namespace WeltaRia
                     {
                         // This is the automatic path: the product is added and validated without
                         // showing any UI.
-                        oBLAddForm.RunLogicForWindowSetAdd(out productSelectionNeedsOK2, ref changedWindowGroup, matchWindowset, EUnitType.StandardUnit, null, Guid.Empty, null);
+                        oBLAddForm.RunLogicForWindowSetAdd(out productSelectionNeedsOK2, ref changedWindowGroup, matchWindowset, EUnitType.Standard, null, Guid.Empty, null);
                         oBLAddForm.PerformMullValidation(changedWindowGroup, matchWindowset);
 
                         if (parameters.Worker != null && parameters.Worker.CancellationPending)

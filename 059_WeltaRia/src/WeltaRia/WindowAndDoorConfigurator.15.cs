@@ -66,7 +66,7 @@ namespace WeltaRia
             // A tip dimension answer replaces the tip-to-tip list with a freshly generated one, so
             // the change is applied against current frame values rather than the list held on the
             // window set.
-            if (type == WindowSetQuestionEnum.DimensionTip)
+            if (type == WindowSetQuestionEnum.TipToTipDimension)
             {
                 props.TipToTipDimensions = this.GenerateTipToTipDimensions(this.Windowgroup.WindowSets[0]);
             }
@@ -135,9 +135,9 @@ namespace WeltaRia
             {
                 WindowSetQuestionTag setTag = new WindowSetQuestionTag();
                 if (displayOnly)
-                    setTag.eType = WindowSetQuestionEnum.DisplayOnlyTip;
+                    setTag.eType = WindowSetQuestionEnum.TipToTipDisplayOnly;
                 else
-                    setTag.eType = WindowSetQuestionEnum.DimensionTip;
+                    setTag.eType = WindowSetQuestionEnum.TipToTipDimension;
 
                 setTag.oD = descDim;
                 setTag.oWS = windowSet;

@@ -31,7 +31,7 @@ namespace ZALDETIA.View.ViewGridAdapter
             }
             public CellImageDisplayStyle DisplayStyle
             {
-                get { return CellImageDisplayStyle.Replacement; }
+                get { return CellImageDisplayStyle.Image; }
             }
             public GroupGridCellFormat FormatAppearance(GroupGridCellFormat CurrentFormat)
             {

@@ -57,7 +57,7 @@ namespace ZALDETIA.View.ViewGridAdapter
 
             public DorroTo.GroupGrid.CellImageDisplayStyle DisplayStyle
             {
-                get { return DorroTo.GroupGrid.CellImageDisplayStyle.Overlay; }
+                get { return DorroTo.GroupGrid.CellImageDisplayStyle.ImageAndText; }
             }
 
             public DorroTo.GroupGrid.GroupGridCellFormat FormatAppearance(DorroTo.GroupGrid.GroupGridCellFormat CurrentFormat)

@@ -116,7 +116,7 @@ namespace ZALDETIA.View.ViewGridAdapter
 
             public DorroTo.GroupGrid.CellImageDisplayStyle DisplayStyle
             {
-                get { return DorroTo.GroupGrid.CellImageDisplayStyle.Overlay; }
+                get { return DorroTo.GroupGrid.CellImageDisplayStyle.ImageAndText; }
             }
 
             public DorroTo.GroupGrid.GroupGridCellFormat FormatAppearance(DorroTo.GroupGrid.GroupGridCellFormat CurrentFormat)
@@ -149,7 +149,7 @@ namespace ZALDETIA.View.ViewGridAdapter
             #region IGroupGridCellFormatter Members
             public DorroTo.GroupGrid.CellImageDisplayStyle DisplayStyle
             {
-                get { return DorroTo.GroupGrid.CellImageDisplayStyle.Full; }
+                get { return DorroTo.GroupGrid.CellImageDisplayStyle.Image; }
             }
 
             public DorroTo.GroupGrid.GroupGridCellFormat FormatAppearance(DorroTo.GroupGrid.GroupGridCellFormat CurrentFormat)
@@ -189,7 +189,7 @@ namespace ZALDETIA.View.ViewGridAdapter
 
             public DorroTo.GroupGrid.CellImageDisplayStyle DisplayStyle
             {
-                get { return DorroTo.GroupGrid.CellImageDisplayStyle.Overlay; }
+                get { return DorroTo.GroupGrid.CellImageDisplayStyle.ImageAndText; }
             }
 
             public DorroTo.GroupGrid.GroupGridCellFormat FormatAppearance(DorroTo.GroupGrid.GroupGridCellFormat CurrentFormat)
@@ -235,7 +235,7 @@ namespace ZALDETIA.View.ViewGridAdapter
             #region IGroupGridCellFormatter Members
             public DorroTo.GroupGrid.CellImageDisplayStyle DisplayStyle
             {
-                get { return DorroTo.GroupGrid.CellImageDisplayStyle.Full; }
+                get { return DorroTo.GroupGrid.CellImageDisplayStyle.Image; }
             }
 
             public DorroTo.GroupGrid.GroupGridCellFormat FormatAppearance(DorroTo.GroupGrid.GroupGridCellFormat CurrentFormat)
@@ -266,7 +266,7 @@ namespace ZALDETIA.View.ViewGridAdapter
             #region IGroupGridCellFormatter Members
             public DorroTo.GroupGrid.CellImageDisplayStyle DisplayStyle
             {
-                get { return DorroTo.GroupGrid.CellImageDisplayStyle.Full; }
+                get { return DorroTo.GroupGrid.CellImageDisplayStyle.Image; }
             }
 
             public DorroTo.GroupGrid.GroupGridCellFormat FormatAppearance(DorroTo.GroupGrid.GroupGridCellFormat CurrentFormat)

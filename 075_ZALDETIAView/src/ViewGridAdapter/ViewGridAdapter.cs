@@ -408,19 +408,19 @@ namespace ZALDETIA.View.ViewGridAdapter
                     Action = AggregateAction.Count;
                     break;
                 case ViewFieldSummaryType.min:   //Min
-                    Action = AggregateAction.Min;
+                    Action = AggregateAction.NumericMin;
                     break;
                 case ViewFieldSummaryType.max:   //Max
-                    Action = AggregateAction.Max;
+                    Action = AggregateAction.NumericMax;
                     break;
                 case ViewFieldSummaryType.average:   //AVG
-                    Action = AggregateAction.Average;
+                    Action = AggregateAction.NumericAverage;
                     break;
                 case ViewFieldSummaryType.last:   //Last
                     Action = AggregateAction.Last;
                     break;
                 case ViewFieldSummaryType.sum:   //Sum
-                    Action = AggregateAction.Sum;
+                    Action = AggregateAction.NumericSum;
                     break;
                 case ViewFieldSummaryType.percentAll:
                     Action = AggregateAction.PercentAll;
@@ -592,7 +592,7 @@ namespace ZALDETIA.View.ViewGridAdapter
                 }
                 else
                 {
-                    Col.ImageDisplayStyle = CellImageDisplayStyle.None;
+                    Col.ImageDisplayStyle = CellImageDisplayStyle.Text;
                 }
 
                 if (SaveSortBy.Count == 0)

@@ -447,12 +447,12 @@ namespace WeltaRia.DECGraphic.Steps
                 this.butFinish.Content = Strings.ReturnFromUnitSelectionModeButtonText;
                 this.butFinish.ToolTip = Strings.ReturnFromUnitSelectionModeToolTip;
             }
-            else if (Context == BusinessLogic.ConfigurationSessionContexts.Add) // add
+            else if (Context == BusinessLogic.ConfigurationSessionContexts.NewLine) // add
             {
                 this.butFinish.Content = Strings.AddToQuote;
                 this.butFinish.ToolTip = Strings.AddToQuoteTooltip;
             }
-            else if (Context == BusinessLogic.ConfigurationSessionContexts.Edit)
+            else if (Context == BusinessLogic.ConfigurationSessionContexts.EditLine)
             {
                 this.butFinish.Content = Strings.SaveLine;
                 this.butFinish.ToolTip = Strings.SaveLineTooltip;
@@ -657,7 +657,7 @@ namespace WeltaRia.DECGraphic.Steps
             // Editing, directly or from a subconfigurator opened while editing, uses the
             // preferences stored with the quote; otherwise the brand's current preferences are
             // used.
-            if (this.Context == BusinessLogic.ConfigurationSessionContexts.Edit || (this.SubconfiguratorContextInformation != null && this.SubconfiguratorContextInformation.MainConfiguratorContext == BusinessLogic.ConfigurationSessionContexts.Edit))
+            if (this.Context == BusinessLogic.ConfigurationSessionContexts.EditLine || (this.SubconfiguratorContextInformation != null && this.SubconfiguratorContextInformation.MainConfiguratorContext == BusinessLogic.ConfigurationSessionContexts.EditLine))
             {
                 clsPreferencesList mainPreferences = null;
                 if (this._configInfo.Quote != null)

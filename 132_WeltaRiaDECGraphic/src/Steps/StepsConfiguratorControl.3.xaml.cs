@@ -89,21 +89,21 @@ namespace WeltaRia.DECGraphic.Steps
 
                 switch (quickCodeResult)
                 {
-                    case PerformQuickCodeResult.UnitInvalidated:
+                    case PerformQuickCodeResult.OK:
                         showWaitCursorAfterQuickCode = true;
                         break;
-                    case PerformQuickCodeResult.InvalidCode:
+                    case PerformQuickCodeResult.InvalidQuickCode:
                         ZALDETIABox.Show(UIResourcesAccess.InvalidCode(), UIResourcesAccess.QuickCode());
                         showWaitCursorAfterQuickCode = false;
                         break;
-                    case PerformQuickCodeResult.NeedAdditionalInformation:
+                    case PerformQuickCodeResult.NormalQuickCode:
 
                         // A null windowset means the layout questions could not be applied. That
                         // case is treated exactly like an invalid code.
                         AWindowset windowSetFromQuickCode = AddFormBusinessLogic.ApplyLayoutQuestionsForNormalQuickCode(c, out newStandardList);
                         if (windowSetFromQuickCode == null)
                         {
-                            goto case PerformQuickCodeResult.InvalidCode;
+                            goto case PerformQuickCodeResult.InvalidQuickCode;
                         }
 
                         // StopAtLayout lets the user pick the unit type and standard in a modal
@@ -254,7 +254,7 @@ namespace WeltaRia.DECGraphic.Steps
             // Answering a product selection question while the unit drawing is shown turns the
             // session into a change-unit workflow. Finishing and the drawing stay hidden until
             // that workflow completes.
-            if (CurrentConfiguratorState == CurrentConfiguratorState.DisplayingQandAWithUnitDrawing)
+            if (CurrentConfiguratorState == CurrentConfiguratorState.DEC)
             {
                 CurrentConfiguratorState = CurrentConfiguratorState.DisplayingQandAForSpecifyingUnits;
 
@@ -689,7 +689,7 @@ namespace WeltaRia.DECGraphic.Steps
                 _configInfo.ChangeProductFailureMessages = null;
             }
 
-            CurrentConfiguratorState = CurrentConfiguratorState.DisplayingQandAWithUnitDrawing;
+            CurrentConfiguratorState = CurrentConfiguratorState.DEC;
 
             //If the user/role SecurityParameter for the conifgurator gadget is set to read only, butFinish should be disabled.
             //This will overwrite the set made in SetActionButtonsEnabledAndVisibilityAndTooltip().
@@ -733,7 +733,7 @@ namespace WeltaRia.DECGraphic.Steps
                 BusinessLogicDEC.CalculateInitalQuestionMetrics(this.WindowGroup.DataAccess.CurrentBrandID, listq, _questionSectionInformationListForEndUserDisplay, favoritesCount > 0);
             }
 
-            if (isFinishAndCopy || (firstTimeForConfiguration && Context == ConfigurationSessionContexts.Initial))
+            if (isFinishAndCopy || (firstTimeForConfiguration && Context == ConfigurationSessionContexts.NewLine))
             {
                 //the second (far) question in the first step should be visible when dec practices a changed workflow of automatically going to a question part of a list
                 StepInformation nextStep = _stepsForEndUserDisplay.GetNextStep(0);

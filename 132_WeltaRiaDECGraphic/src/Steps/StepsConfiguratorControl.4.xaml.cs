@@ -559,11 +559,11 @@ namespace WeltaRia.DECGraphic.Steps
                         }
                         else
                         {
-                            if (!this.PassesFinishValidationChecks(FinishTypes.Normal))
+                            if (!this.PassesFinishValidationChecks(FinishTypes.FinishAndExit))
                             {
                                 return;
                             }
-                            this.PerformUnitFinish(FinishTypes.Normal);
+                            this.PerformUnitFinish(FinishTypes.FinishAndExit);
                             this.RemoveAllQuestionsInStep(false);
                         }
                         // Set before closing, so a second click returns at the top of this method.
@@ -587,11 +587,11 @@ namespace WeltaRia.DECGraphic.Steps
         {
             // The line is finished before the copy runs. The background work copies the last
             // output line item master, which is the one this finish produced.
-            if (!this.PassesFinishValidationChecks(FinishTypes.AcceptAndCopy))
+            if (!this.PassesFinishValidationChecks(FinishTypes.FinishAndCopy))
             {
                 return;
             }
-            this.PerformUnitFinish(FinishTypes.AcceptAndCopy);
+            this.PerformUnitFinish(FinishTypes.FinishAndCopy);
 
             // get the system culture to the new thread - it keeps setting the thread culture to InvariantCulture
             ZALDETIA.CommonLibrary.ThreadCultureParameters threadParms = new ZALDETIA.CommonLibrary.ThreadCultureParameters();
@@ -614,7 +614,7 @@ namespace WeltaRia.DECGraphic.Steps
 
             // Reset only after the copy succeeded. On error the whole configurator is cancelled
             // instead.
-            this.ResetForNextLine(FinishTypes.AcceptAndCopy);
+            this.ResetForNextLine(FinishTypes.FinishAndCopy);
             // the background thread created a new copy of the line item prime class and the window group
             AcceptAndCopyBackgroundResults threadResults = (AcceptAndCopyBackgroundResults)threadedDlg.Result;
 

@@ -90,7 +90,7 @@ namespace WeltaRia.DECGraphic.Steps
             Mouse.OverrideCursor = Cursors.Wait;
             try
             {
-                this.DoFinishAndNewOrNext(FinishTypes.FinishAndNewLine);
+                this.DoFinishAndNewOrNext(FinishTypes.FinishAndNew);
             }
             finally
             {
@@ -139,14 +139,14 @@ namespace WeltaRia.DECGraphic.Steps
         /// </summary>
         private void ResetForNextLine(FinishTypes finishType)
         {
-            if (finishType != FinishTypes.FinishAndCopyLine)
+            if (finishType != FinishTypes.FinishAndCopy)
             {
                 _configInfo.InitialProductListSelections = (ProductListSelections)null;
                 CompletedInitialConfigurationMethod = InitialConfigurationMethods.Unknown;
             }
             // The copy flag is read later by PerformUnitFinish, which resets the POID so the
             // copied line is not tied to the source line's purchase order ID.
-            IsAcceptAndCopyLine = finishType == FinishTypes.FinishAndCopyLine;
+            IsAcceptAndCopyLine = finishType == FinishTypes.FinishAndCopy;
             _productSelectionIsForChangeWorkflow = false;
             ChangeWorkflowProductTree = null;
             _assessmentWindowGroup = null;
@@ -166,13 +166,13 @@ namespace WeltaRia.DECGraphic.Steps
             // adding a new line, because the next unit is new even when the session began as an
             // edit.
             if (finishType != FinishTypes.CancelModifications)
-                Context = ConfigurationSessionContexts.AddNewLine;
+                Context = ConfigurationSessionContexts.NewLine;
             IsUnitComplete = false;
         }
         /// <summary>
         /// Turns the configured window group into a line item master, appends it to
         /// OutputLineItemMasters, and then updates filtering, preferences and metrics. Only the
-        /// AddNewLine, EditQuote, AddOrderOptions and EditOrderOptions contexts are supported; any
+        /// NewLine, EditQuote, AddOrderOptions and EditOrderOptions contexts are supported; any
         /// other context throws.
         /// </summary>
         private void PerformUnitFinish(FinishTypes finishType)
@@ -198,7 +198,7 @@ namespace WeltaRia.DECGraphic.Steps
             // line.
             BusinessLogicDEC.ClearSoftStops(this.WindowGroup);
             clsLineItemMaster lineItemMaster;
-            if (this.Context == ConfigurationSessionContexts.AddNewLine)
+            if (this.Context == ConfigurationSessionContexts.NewLine)
             {
                 Convertor convertor = this.GetConvertor();
                 lineItemMaster = convertor.ConvertWGToLIMForNewLine(this.NextLIM, this.WindowGroup, ConfigurationStatus.CompletedNormally, this._configInfo.CenterpointAppConfig, this._configInfo.IsDealerQuoteLine, this._configInfo.KeepOverrideDealerPricing, this._configInfo.KeepOverrideCustomerPricing, this._configInfo.VersionInfo, new Action<clsLineItemMaster>(this.ShowSpecialOrderForm), DecGraphicResources.Strings.SpecialDescription, this._configInfo.NextMinorLineNumber, this.CompletedInitialConfigurationMethod, true);
@@ -504,7 +504,7 @@ namespace WeltaRia.DECGraphic.Steps
             this.mnuViewAllQAHistoryRules.Visibility = !flag || !this._configInfo.ConfiguratorAppConfig.CanViewQAScriptHistory ? Visibility.Collapsed : Visibility.Visible;
             this.mnuPricing.Visibility = !flag || !this._configInfo.Debug && (!this._configInfo.ConfiguratorAppConfig.ViewBOM || this._configInfo.User == null || this._configInfo.User.ValidateSecurity("HidePricingInWindowConfigurator")) ? Visibility.Collapsed : Visibility.Visible;
             this.mnuExportUnit.Visibility = !flag || !this._configInfo.Debug && (this._configInfo.ConfiguratorAppConfig.HideImportExportButton || this._configInfo.User.ValidateSecurity("HideExportUnitInWindowConfigurator")) ? Visibility.Collapsed : Visibility.Visible;
-            this.mnuImportUnit.Visibility = !flag || this.Context != ConfigurationSessionContexts.AddNewLine || this.SubconfiguratorContextInformation != null || !this._configInfo.Debug && (this._configInfo.ConfiguratorAppConfig.HideImportExportButton || !this._configInfo.ConfiguratorAppConfig.ImportUnit || this._configInfo.User.ValidateSecurity("HideImportUnitInWindowConfigurator")) ? Visibility.Collapsed : Visibility.Visible;
+            this.mnuImportUnit.Visibility = !flag || this.Context != ConfigurationSessionContexts.NewLine || this.SubconfiguratorContextInformation != null || !this._configInfo.Debug && (this._configInfo.ConfiguratorAppConfig.HideImportExportButton || !this._configInfo.ConfiguratorAppConfig.ImportUnit || this._configInfo.User.ValidateSecurity("HideImportUnitInWindowConfigurator")) ? Visibility.Collapsed : Visibility.Visible;
             this.mnuPerformanceCounters.Visibility = !flag || !this._configInfo.Debug && this._configInfo.ParadigmPerformanceList == null ? Visibility.Collapsed : Visibility.Visible;
             this.mnuDPRating.Visibility = flag && this._configInfo.Debug ? Visibility.Visible : Visibility.Collapsed;
             this.mnuDescription.Visibility = !flag || this._configInfo.User.ValidateSecurity("HideDescriptionInWindowConfigurator") ? Visibility.Collapsed : Visibility.Visible;

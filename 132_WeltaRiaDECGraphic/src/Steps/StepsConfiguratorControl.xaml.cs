@@ -147,7 +147,7 @@ namespace WeltaRia.DECGraphic.Steps
             // Product selection is forced for a new line with no booked price, for the
             // change-workflow-only edit, and whenever answers were carried over, so the user picks
             // a product before any DEC step.
-            if ((Context == ConfigurationSessionContexts.Create
+            if ((Context == ConfigurationSessionContexts.NewLine
                 && bHasBookedPrice == false)
                 || (Context == ConfigurationSessionContexts.EditProductSelectionChangeWorkflowOnly)
                 || answersWereTransferred)
@@ -159,7 +159,7 @@ namespace WeltaRia.DECGraphic.Steps
                 // The change-workflow edit uses its own product selection state; every other case
                 // entering this branch starts from default answers.
                 CurrentConfiguratorState = (Context == ConfigurationSessionContexts.EditProductSelectionChangeWorkflowOnly) ?
-                    CurrentConfiguratorState.ChangeWorkflowProductSelection : CurrentConfiguratorState.DefaultAnswers;
+                    CurrentConfiguratorState.ProductSelectionForChange : CurrentConfiguratorState.DefaultAnswers;
 
                 butFinish.IsEnabled = false;
 
@@ -196,11 +196,11 @@ namespace WeltaRia.DECGraphic.Steps
                 throw new InvalidOperationException();
             }
 
-            // A plain Edit enters DEC mode with the line's stored configuration method only when
+            // A plain EditLine enters DEC mode with the line's stored configuration method only when
             // no answers were transferred; with transferred answers it stays in the product
             // selection forced above.
             if (Context == ConfigurationSessionContexts.EditProductSelectionWithPostMergeChanges
-                || (Context == ConfigurationSessionContexts.Edit && answersWereTransferred == false))
+                || (Context == ConfigurationSessionContexts.EditLine && answersWereTransferred == false))
             {
                 CompletedInitialConfigurationMethod = NextLIM.InitialConfigurationMethod;
                 SetInDECMode(false, firstTimeForConfiguration: true, isFinishAndCopy: false, applyingFavorite: false);
@@ -292,7 +292,7 @@ namespace WeltaRia.DECGraphic.Steps
                 var context = this.SubconfiguratorContextInformation == null ? Context : this.SubconfiguratorContextInformation.MainConfiguratorContext;
                 return context == ConfigurationSessionContexts.EditProductSelectionWithPostMergeChanges
                     || context == ConfigurationSessionContexts.EditProductSelectionMergeWorkflowOnly
-                    || context == ConfigurationSessionContexts.Edit;
+                    || context == ConfigurationSessionContexts.EditLine;
             }
         }
 

@@ -233,11 +233,11 @@ namespace ZALDETIA.GlobalChanges
                             attribute = new PropAttributeItem(oPQ.ToString(), control_value);
                             if(oPQ.QuestionType == QuestionTypes.ComboBox || oPQ.QuestionType == QuestionTypes.MultiColumnCombo)
                             {
-                                attribute.Type = PropAttributeType.ComboBox;
+                                attribute.Type = PropAttributeType.DropList;
                             }
                             else
                             {
-                                attribute.Type = PropAttributeType.TextBox;
+                                attribute.Type = PropAttributeType.EditText;
                             }
                             attribute.BackGroundColor = oPQ.Color;
                             // Questions with no default offer "no change". Questions with a

@@ -1434,14 +1434,14 @@ namespace ZALDETIA.QuotePreferences
 
               oProp = new DorroTo.PropControl.PropAttributeItem(((ZALDETIA.CommonLibrary.clsPrefQuestion)oQuestion).ToString(), sAnswerForDisplay);
 
-              // Choice and Note questions pick from a list; other types use Item.
+              // Choice and Note questions pick from a list; other types use the editable list (DropDown).
               if (oQuestion.QuestionType == WeltaRia.QuestionTypes.Choice || oQuestion.QuestionType == WeltaRia.QuestionTypes.Note)
               {
-                oProp.Type = DorroTo.PropControl.PropAttributeType.PredefinedList;
+                oProp.Type = DorroTo.PropControl.PropAttributeType.DropList;
               }
               else
               {
-                oProp.Type = DorroTo.PropControl.PropAttributeType.Item;
+                oProp.Type = DorroTo.PropControl.PropAttributeType.DropDown;
               }
 
               oProp.BackGroundColor = oQuestion.Color;

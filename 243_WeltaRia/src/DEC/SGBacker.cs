@@ -203,7 +203,7 @@ namespace WeltaRia.DEC
             propControlBacker.AddCategoryAttribute(oCatId, ref oPropAttributeItem);
 
             oPropAttributeItem = new PropAttributeItem("Select Part", "");
-            oPropAttributeItem.Type = PropAttributeType.ButtonBox;
+            oPropAttributeItem.Type = PropAttributeType.CustomA;
             oPropAttributeItem.Values.Add(oBacker);
             propControlBacker.AddCategoryAttribute(oCatId, ref oPropAttributeItem);
 
@@ -248,7 +248,7 @@ namespace WeltaRia.DEC
                     this.oAddBacker2ID = oCatId2;
 
                     oPropAttributeItem = new PropAttributeItem("Add Backer2", "");
-                    oPropAttributeItem.Type = PropAttributeType.ButtonBox;
+                    oPropAttributeItem.Type = PropAttributeType.CustomA;
                     oPropAttributeItem.Values.Add("");
                     propControlBacker.AddCategoryAttribute(oCatId2, ref oPropAttributeItem);
                 }
@@ -279,7 +279,7 @@ namespace WeltaRia.DEC
             propControlBacker.AddCategoryAttribute(oCatId, ref oPropAttributeItem);
 
             oPropAttributeItem = new PropAttributeItem("Select Part", "");
-            oPropAttributeItem.Type = PropAttributeType.ButtonBox;
+            oPropAttributeItem.Type = PropAttributeType.CustomA;
             oPropAttributeItem.Values.Add(oBacker);
             propControlBacker.AddCategoryAttribute(oCatId, ref oPropAttributeItem);
 
@@ -302,7 +302,7 @@ namespace WeltaRia.DEC
             this.oAddBacker2ID = oCatId;
 
             oPropAttributeItem = new PropAttributeItem("Remove Backer2", "");
-            oPropAttributeItem.Type = PropAttributeType.ButtonBox;
+            oPropAttributeItem.Type = PropAttributeType.CustomA;
             oPropAttributeItem.Values.Add("");
             propControlBacker.AddCategoryAttribute(oCatId, ref oPropAttributeItem);
         }
@@ -419,7 +419,7 @@ namespace WeltaRia.DEC
                         this.oAddBacker2ID = oCatId;
 
                         PropAttributeItem itemAddBacker2 = new PropAttributeItem("Add Backer2", "");
-                        itemAddBacker2.Type = PropAttributeType.ButtonBox;
+                        itemAddBacker2.Type = PropAttributeType.CustomA;
                         itemAddBacker2.Values.Add("");
                         propControlBacker.AddCategoryAttribute(oCatId, ref itemAddBacker2);
                         break;

@@ -183,7 +183,7 @@ namespace WeltaRia.DEC
             this.propControlBox.AddCategoryAttribute(catBox, ref selectPartBox);
 
             PropAttributeItem itemSelectPartBox = new PropAttributeItem("Select Part", "");
-            itemSelectPartBox.Type = PropAttributeType.Button;
+            itemSelectPartBox.Type = PropAttributeType.CustomA;
             itemSelectPartBox.Values.Add(box);
             this.propControlBox.AddCategoryAttribute(catBox, ref itemSelectPartBox);
 

@@ -128,14 +128,14 @@ namespace WeltaRia.DEC {
 			propControlCaming.AddCategoryAttribute(oCamingCategoryID, ref oProp);
 
 			oProp = new PropAttributeItem("Select Part", "");
-			oProp.Type = PropAttributeType.Button;
+			oProp.Type = PropAttributeType.CustomA;
 			oProp.Values.Add(oC);
 			propControlCaming.AddCategoryAttribute(oCamingCategoryID, ref oProp);
 
 			// do not add this attribute if there is dec type answer
 			if (oC.PartNumber != "" && oC.Width <= 0.0f) {
 				oProp = new PropAttributeItem("Redraw Caming Width", "");
-				oProp.Type = PropAttributeType.Button;
+				oProp.Type = PropAttributeType.CustomA;
 				oProp.Values.Add(oC);
 				propControlCaming.AddCategoryAttribute(oCamingCategoryID, ref oProp);
 			}
@@ -145,7 +145,7 @@ namespace WeltaRia.DEC {
 				// set up the space gap property
 				string strSpaceGap = SGHelper.oAppConfig.DefaultSpaceGap;
 				oProp = new PropAttributeItem("Space Gap", strSpaceGap);
-				oProp.Type = PropAttributeType.List;
+				oProp.Type = PropAttributeType.DropList;
 				oProp.Values.Add("0");
 				oProp.Values.Add("1/64");
 				oProp.Values.Add("1/32");

@@ -192,7 +192,7 @@ namespace WeltaRia.DEC
 					// The piece itself is stored in the button's values so OnButtonClick can find
 					// it again by ID.
 					pai = new PropAttributeItem("Remove this cluster", "");
-					pai.Type = PropAttributeType.Button;
+					pai.Type = PropAttributeType.CustomA;
 					pai.Values.Add(cpPiece);
 					this.oPropControl.AddCategoryAttribute(gCluster, ref pai);
 				}

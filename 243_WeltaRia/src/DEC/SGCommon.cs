@@ -271,7 +271,7 @@ namespace WeltaRia.DEC
             // Unit Type selection
 	        PropAttributeItem pai = new PropAttributeItem( "Unit Type", oSG.UnitType.ToString() );
             pai.Tag = "";
-            pai.Type = PropAttributeType.DropDownList;
+            pai.Type = PropAttributeType.DropList;
             // Unit Type is shown but locked against editing here.
             pai.Locked = true;
             //Add unit types to dropdown box
@@ -288,7 +288,7 @@ namespace WeltaRia.DEC
 	            // UpdateConfigurationStatuses survives each Reload.
 	            m_oPAIConfStatus = new PropAttributeItem( "Configuration Status", oSG.Status.ToString() );
                 m_oPAIConfStatus.Tag = "";
-                m_oPAIConfStatus.Type = PropAttributeType.DropDownList;
+                m_oPAIConfStatus.Type = PropAttributeType.DropList;
                 foreach (ConfigurationStatus confStatus in Enum.GetValues(typeof(ConfigurationStatus)))
                 {
                     m_oPAIConfStatus.Values.Add(confStatus.ToString());
@@ -300,7 +300,7 @@ namespace WeltaRia.DEC
             ArrayList arrTotalThickness = SGHelper.GetTotalThickness();
             PropAttributeItem paiThick = new PropAttributeItem( "Total Thickness", oSG.TotalThickness);
             paiThick.Tag = "";
-            paiThick.Type = PropAttributeType.DropDownList;
+            paiThick.Type = PropAttributeType.DropList;
             foreach( string sClass in arrTotalThickness)
             {
                 paiThick.Values.Add( sClass );
@@ -317,14 +317,14 @@ namespace WeltaRia.DEC
                 paiThick.Attribute = "";
                 PropAttributeItem pailtem = new PropAttributeItem("      Other", "");
                 pailtem.Tag = "";
-                pailtem.Type = PropAttributeType.Text;
+                pailtem.Type = PropAttributeType.EditText;
                 propControl1.AddCategoryAttribute(idConfigCategory, ref pailtem);
             }
 
             //Design Name
 		    PropAttributeItem paiDesName = new PropAttributeItem( "Design Name", oSG.DesignName );
             paiDesName.Tag = string.Empty;
-            paiDesName.Type = PropAttributeType.Text;
+            paiDesName.Type = PropAttributeType.EditText;
             propControl1.AddCategoryAttribute( idConfigCategory, ref paiDesName );
             
             // Layers whose name contains CONNECTED, in any case, get a single info row with no
@@ -352,13 +352,13 @@ namespace WeltaRia.DEC
                         // Values[0] carries the layer name. OnButtonClick reads it to know which
                         // layer to reassign, and ignores rows whose Values list is empty.
                         pai2.Values.Add(sgLayer.Name);
-                        pai2.Type = PropAttributeType.EllipseButtonText;
+                        pai2.Type = PropAttributeType.PictureList;
                         propControl1.AddCategoryAttribute(idGlassCategory, ref pai2);
                         string sGrain = SGHelper.CheckGlassGrainDirection(sgLayer.Name);
                         PropAttributeItem pai3 = new PropAttributeItem("    Grain Direction", sGrain);
                         try
                         {
-                            pai3.Type = PropAttributeType.DropDownListImage;
+                            pai3.Type = PropAttributeType.DropDownImage;
                             // Maps the angle in degrees to one of the 12 grain images, one per 15°
                             // over a half turn, so opposite directions share an image. For
                             // example, 45 gives 45 % 180 / 15 = 3, and 195 gives 15 / 15 = 1. A

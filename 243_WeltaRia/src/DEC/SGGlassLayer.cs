@@ -427,7 +427,7 @@ namespace WeltaRia.DEC
 
             Guid guid = propControl.AddCategory(oSGLayer.Name);
             PropAttributeItem propItem = new PropAttributeItem("Layer Name", oSGLayer.Name);
-            propItem.Type = PropAttributeType.Text;
+            propItem.Type = PropAttributeType.EditText;
             propItem.Values.Add(oSGLayer);
             propItem.Values.Add(tabPage);
             propControl.AddCategoryAttribute(guid, ref propItem);
@@ -444,7 +444,7 @@ namespace WeltaRia.DEC
                oSGLayer.PC.SelectionOrder = DEFAULT_SELECTIONORDER;
                PropAttributeItem propPartNumberItem = new PropAttributeItem("Layer Part Number", SGHelper.CheckGlassPartNumber(oSGLayer.Name));
                propPartNumberItem.Values.Add(oSGLayer.Name);
-               propPartNumberItem.Type = PropAttributeType.StandardValue;
+               propPartNumberItem.Type = PropAttributeType.PictureList;
                propControl.AddCategoryAttribute(guid, ref propPartNumberItem);
             }
 
@@ -457,7 +457,7 @@ namespace WeltaRia.DEC
             if (!regex_not.IsMatch(oSGLayer.Name) || !regex_connect.IsMatch(oSGLayer.Name))
             {
                PropAttributeItem removePropItem = new PropAttributeItem("Remove this layer", oSGLayer.Pieces.Count.ToString() + " pieces");
-               removePropItem.Type = PropAttributeType.StandardValue;
+               removePropItem.Type = PropAttributeType.PictureList;
                removePropItem.Values.Add(oSGLayer);
                removePropItem.Tag = i;
                propControl.AddCategoryAttribute(guid, ref removePropItem);
@@ -483,7 +483,7 @@ namespace WeltaRia.DEC
                {
                   // Select Part
                   PropAttributeItem partNumberPropItem = new PropAttributeItem("Select Part", "");
-                  partNumberPropItem.Type = PropAttributeType.StandardValue;
+                  partNumberPropItem.Type = PropAttributeType.PictureList;
                   partNumberPropItem.Values.Add(oSGPiece);
                   propControl.AddCategoryAttribute((oPieceGuid), ref partNumberPropItem);
 
@@ -492,7 +492,7 @@ namespace WeltaRia.DEC
                   nameProptem.ID = oSGPiece.ID;
                   propControl.AddCategoryAttribute((oPieceGuid), ref nameProptem);
 
-                  nameProptem.Type = PropAttributeType.Text;
+                  nameProptem.Type = PropAttributeType.EditText;
                   // The order of Values is read back in OnPropChanged "Name": [0] the piece, [1]
                   // the PropControl, [2] the piece's category.
                   nameProptem.Values.Add(oSGPiece);

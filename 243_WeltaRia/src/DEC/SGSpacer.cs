@@ -186,7 +186,7 @@ namespace WeltaRia.DEC
 				propControlSpacer.AddCategoryAttribute(newID, ref attribName);
 
 				PropAttributeItem attribSelect = new PropAttributeItem("Select Part", "");
-				attribSelect.Type = PropAttributeType.ImageButton;
+				attribSelect.Type = PropAttributeType.CustomA;
 				attribSelect.Values.Add(oSpacer);
 				propControlSpacer.AddCategoryAttribute(newID, ref attribSelect);
 
@@ -232,7 +232,7 @@ namespace WeltaRia.DEC
 				bResetBox = true;
 
 				PropAttributeItem attribResetBox = new PropAttributeItem("Reset " + SGHelper.sBoxChannel, "Yes");
-				attribResetBox.Type = PropAttributeType.List;
+				attribResetBox.Type = PropAttributeType.DropList;
 
 				//Clear original values
 				attribResetBox.Values.Clear();

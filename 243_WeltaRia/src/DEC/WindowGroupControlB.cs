@@ -198,7 +198,7 @@ namespace WeltaRia.DEC
                     ParadigmPlus.BusinessLogic.Resources.Strings.KeepSize;
                 PropAttributeItem oAttr = new PropAttributeItem(ParadigmPlus.BusinessLogic.Resources.Strings.Sizing, sAnswer);
                 oAttr.ID = this.m_gKeepGrowID;
-                oAttr.Type = PropAttributeType.List;
+                oAttr.Type = PropAttributeType.DropList;
                 oAttr.Values.Add(ParadigmPlus.BusinessLogic.Resources.Strings.GrowAsNeeded);
                 oAttr.Values.Add(ParadigmPlus.BusinessLogic.Resources.Strings.KeepSize);
                 oWGQT = new WindowGroupQuestionTag();
@@ -342,7 +342,7 @@ namespace WeltaRia.DEC
                 // among them.
                 PropAttributeItem oAttr = new PropAttributeItem("Measurement Type", AppConfig.TipToTipTypesWrapper.GetName(oWG.TipToTipType));
                 oAttr.ID = this.m_gTipToTipID;
-                oAttr.Type = PropAttributeType.List;
+                oAttr.Type = PropAttributeType.DropList;
 
                 foreach (string s in ParadigmPlus.BusinessLogic.BusinessLogicQandA.GetAvailableMeasurementEntryTypesDisplayNames(oWG, null, AppConfig.TipToTipTypesWrapper))
                     oAttr.Values.Add(s);
@@ -394,7 +394,7 @@ namespace WeltaRia.DEC
                                 oWGQT.oD.CurrentAnswer.DisplayName);
                     }
                     oAttr = new PropAttributeItem(oWGQT.oD.DisplayName, s);
-                    oAttr.Type = PropAttributeType.List;
+                    oAttr.Type = PropAttributeType.DropList;
                     oAttr.Tag = oWGQT;
 
                     if (oWGQT.oD.InfoLinkDefined() && oWGQT.oD.InfoLinkIconDefined())
@@ -500,7 +500,7 @@ namespace WeltaRia.DEC
 
                         oAttr = new PropAttributeItem(oWGQT.oD.DisplayName, s);
 
-                        oAttr.Type = PropAttributeType.Short_text;
+                        oAttr.Type = PropAttributeType.EditText;
                         oAttr.Tag = oWGQT;
 
                         if (oWGQT.oD.InfoLinkDefined() && oWGQT.oD.InfoLinkIconDefined())
@@ -594,7 +594,7 @@ namespace WeltaRia.DEC
                                 oWGQT.oD.CurrentAnswer.DisplayName);
                     }
                     oAttr = new PropAttributeItem(oWGQT.oD.DisplayName, s);
-                    oAttr.Type = PropAttributeType.List;
+                    oAttr.Type = PropAttributeType.DropList;
                     oAttr.Tag = oWGQT;
                     // Tip-to-tip rows keep their own Locked flag and are not locked by the type.
                     // Their DimensionID is assigned directly, without the shared-ID check.
@@ -672,7 +672,7 @@ namespace WeltaRia.DEC
 
                         oAttr = new PropAttributeItem(oWGQT.oD.DisplayName, s);
 
-                        oAttr.Type = PropAttributeType.Short_text;
+                        oAttr.Type = PropAttributeType.EditText;
                         oAttr.Tag = oWGQT;
                         oAttr.Locked = oWGQT.oD.Locked;
                         oAttr.ID = oWGQT.oD.DimensionID;

@@ -597,7 +597,7 @@ namespace WeltaRia.DEC
 
             foreach (PropAttributeItem p in oPCIDimension.AttributePropItems)
             {
-                if (p.Type == PropAttributeType.ChildPropList)
+                if (p.Type == PropAttributeType.SubCategory)
                 {
                     PropCategoryItem category = (PropCategoryItem)p.Values[0];
                     SaveDimensionsExpandedState(category, sPath + "||");
@@ -626,7 +626,7 @@ namespace WeltaRia.DEC
 
             foreach (PropAttributeItem p in oPCIDimension.AttributePropItems)
             {
-                if (p.Type == PropAttributeType.ChildPropList)
+                if (p.Type == PropAttributeType.SubCategory)
                 {
                     PropCategoryItem category = (PropCategoryItem)p.Values[0];
                     RestoreDimensionsExpandedState(category, sPath + "||");
@@ -645,7 +645,7 @@ namespace WeltaRia.DEC
 
             foreach (PropAttributeItem p in oPCIWrapping.AttributePropItems)
             {
-                if (p.Type == PropAttributeType.ChildPropList)
+                if (p.Type == PropAttributeType.SubCategory)
                 {
                     PropCategoryItem category = (PropCategoryItem)p.Values[0];
                     SaveWrappingExpandedState(category);
@@ -666,7 +666,7 @@ namespace WeltaRia.DEC
 
             foreach (PropAttributeItem p in oPCIWrapping.AttributePropItems)
             {
-                if (p.Type == PropAttributeType.ChildPropList)
+                if (p.Type == PropAttributeType.SubCategory)
                 {
                     PropCategoryItem category = (PropCategoryItem)p.Values[0];
                     RestoreWrappingExpandedState(category);
@@ -867,7 +867,7 @@ namespace WeltaRia.DEC
 
                 p.ID = BusinessLogicQandA.GetStaticWSPropID(oWS.ID, 1, m_oStaticPropIDs);
 
-                p.Type = PropAttributeType.List;
+                p.Type = PropAttributeType.DropList;
                 p.Values.Add(FacingTypes.Interior.ToString());
                 p.Values.Add(FacingTypes.Exterior.ToString());
                 WindowSetQuestionTag oWGQT = new WindowSetQuestionTag();
@@ -907,7 +907,7 @@ namespace WeltaRia.DEC
                 
                 p.ID = BusinessLogicQandA.GetStaticWSPropID(oWS.ID, 2, m_oStaticPropIDs);
                 
-                p.Type = PropAttributeType.List;
+                p.Type = PropAttributeType.DropList;
                 p.Values.Add(Strings.GrowAsNeeded);
                 p.Values.Add(Strings.KeepSize);
                 WindowSetQuestionTag oWGQT = new WindowSetQuestionTag();
@@ -1181,7 +1181,7 @@ namespace WeltaRia.DEC
                             CommentRoomPAI.ID = GetWrappingPropID(MWG.ID, MWG.ID);
                             oPCI.ID = GetWrappingCatID(MWG.ID, CommentRoomPAI.ID);
                             CommentRoomPAI.DataType = PropDataType.String;
-                            CommentRoomPAI.Type = DorroTo.PropControl.PropAttributeType.Edit;
+                            CommentRoomPAI.Type = DorroTo.PropControl.PropAttributeType.EditText;
                             CommentRoomPAI.MaxLength = AppConfig.CommentRoomFieldLength;
                             WrapQuestionTag oWrapQuestionTag = new WrapQuestionTag();
                             oWrapQuestionTag.gMullWindowGroupID = MWG.ID;
@@ -1226,7 +1226,7 @@ namespace WeltaRia.DEC
             {
                 case QuestionTypes.MultiChoiceNumeric:
                     {
-                        oPAT = PropAttributeType.List;
+                        oPAT = PropAttributeType.DropList;
 
                         if (oQ.CurrentAnswer == null)
                         {
@@ -1262,7 +1262,7 @@ namespace WeltaRia.DEC
 
                 case QuestionTypes.FreeNumeric:
                     {
-                        oPAT = PropAttributeType.Edit;
+                        oPAT = PropAttributeType.EditText;
 
                         // -1 marks an unanswered numeric value, so an empty cell is shown.
                         if (oQ.CurrentFloatValue == -1)
@@ -1283,7 +1283,7 @@ namespace WeltaRia.DEC
 
                 case QuestionTypes.MultiChoiceText:
                     {
-                        oPAT = PropAttributeType.List;
+                        oPAT = PropAttributeType.DropList;
 
                         if (oQ.CurrentAnswer == null)
                         {
@@ -1305,7 +1305,7 @@ namespace WeltaRia.DEC
 
                 case QuestionTypes.FreeText:
                     {
-                        oPAT = PropAttributeType.Edit;
+                        oPAT = PropAttributeType.EditText;
 
                         sAnswer = oQ.CurrentStringValue;
                     }
@@ -1447,7 +1447,7 @@ namespace WeltaRia.DEC
             {
                 PropAttributeItem MeasurementProp = new PropAttributeItem("Measurement Type", AppConfig.TipToTipTypesWrapper.GetName(oWS.TipToTipType));
                 MeasurementProp.ID = BusinessLogicQandA.GetStaticWSPropID(oWS.ID, 5, m_oStaticPropIDs);
-                MeasurementProp.Type = PropAttributeType.List;
+                MeasurementProp.Type = PropAttributeType.DropList;
 
                 foreach (string sMTD in BusinessLogicQandA.GetAvailableMeasurementEntryTypesDisplayNames(null,oWS,AppConfig.TipToTipTypesWrapper))
                 {
@@ -1501,7 +1501,7 @@ namespace WeltaRia.DEC
                                     this.m_oNumericDisplayParameters.FractionTolerance, oD.CurrentAnswer.DisplayName);
                         }
                         p = new PropAttributeItem(oD.DisplayName, sValue);
-                        p.Type = PropAttributeType.List;
+                        p.Type = PropAttributeType.DropList;
                         p.Tag = oWSQT;
 
                         // Bug #43: Set up Information Link settings
@@ -1579,7 +1579,7 @@ namespace WeltaRia.DEC
                                     this.m_oNumericDisplayParameters.FractionTolerance, oD.Value);
                         }
                         p = new PropAttributeItem(oD.DisplayName, sValue);
-                        p.Type = PropAttributeType.Edit;
+                        p.Type = PropAttributeType.EditText;
                         p.Tag = oWSQT;
 
                         // Bug #43: Set up Information Link settings
@@ -1673,7 +1673,7 @@ namespace WeltaRia.DEC
                                     this.m_oNumericDisplayParameters.FractionTolerance, oD.CurrentAnswer.DisplayName);
                         }
                         p = new PropAttributeItem(oD.DisplayName, sValue);
-                        p.Type = PropAttributeType.List;
+                        p.Type = PropAttributeType.DropList;
                         p.Tag = oWSQT;
                         p.Locked = oD.Locked;
 
@@ -1748,7 +1748,7 @@ namespace WeltaRia.DEC
                                     this.m_oNumericDisplayParameters.FractionTolerance, oD.Value);
                         }
                         p = new PropAttributeItem(oD.DisplayName, sValue);
-                        p.Type = PropAttributeType.Edit;
+                        p.Type = PropAttributeType.EditText;
                         p.Tag = oWSQT;
                         p.Locked = oD.Locked;
 
@@ -1851,7 +1851,7 @@ namespace WeltaRia.DEC
                 }
                 PropAttributeItem m_oKeepGrowPAI = new PropAttributeItem(Strings.Sizing, sKeepGrowValue);
                 m_oKeepGrowPAI.ID = m_gKeepGrowID;
-                m_oKeepGrowPAI.Type = PropAttributeType.List;
+                m_oKeepGrowPAI.Type = PropAttributeType.DropList;
                 m_oKeepGrowPAI.Values.Add(Strings.GrowAsNeeded);
                 m_oKeepGrowPAI.Values.Add(Strings.KeepSize);
                 WindowGroupQuestionTag oWGQT = new WindowGroupQuestionTag();
@@ -1966,7 +1966,7 @@ namespace WeltaRia.DEC
             {
                 PropAttributeItem MeasurementProp = new PropAttributeItem("Measurement Type", this.oWG.ParadigmPlusAppConfig.TipToTipTypesWrapper.GetName(oWG.TipToTipType));
                 MeasurementProp.ID = m_gTipToTipID;
-                MeasurementProp.Type = PropAttributeType.List;
+                MeasurementProp.Type = PropAttributeType.DropList;
                 foreach (string sMTD in BusinessLogicQandA.GetAvailableMeasurementEntryTypesDisplayNames(oWG,null,this.oWG.ParadigmPlusAppConfig.TipToTipTypesWrapper))
                 {
                     MeasurementProp.Values.Add(sMTD);
@@ -2144,7 +2144,7 @@ namespace WeltaRia.DEC
                     {
                         appProp = new PropAttributeItem("Grille Type", sValue);
                     }
-                    appProp.Type = PropAttributeType.List;
+                    appProp.Type = PropAttributeType.DropList;
 
                     // Get stop type for grille question (data does not exist in physical question)
                     CommonLibrary.StopTypeEnum stopType = CommonLibrary.StopTypeEnum.NoStop;
@@ -2245,7 +2245,7 @@ namespace WeltaRia.DEC
                     {
                         appProp = new PropAttributeItem("Grille Pattern", sValue);
                     }
-                    appProp.Type = PropAttributeType.List;
+                    appProp.Type = PropAttributeType.DropList;
 
                     // Get stop type for grille question (data does not exist in physical question)
                     CommonLibrary.StopTypeEnum stopType = CommonLibrary.StopTypeEnum.NoStop;
@@ -2316,7 +2316,7 @@ namespace WeltaRia.DEC
                 {
                     PropAttributeItem oConnectionPointsProp;
                     oConnectionPointsProp = new PropAttributeItem("Connection Points", "");
-                    oConnectionPointsProp.Type = PropAttributeType.Command;
+                    oConnectionPointsProp.Type = PropAttributeType.CustomA;
                     WindowCommonQuestionTag oCPQT = null;
                     oCPQT = new WindowCommonQuestionTag();
                     oCPQT.oType = WindowCommonEnum.GrilleConnectionPoints;
@@ -2359,7 +2359,7 @@ namespace WeltaRia.DEC
 
                 Guid gCatID = propControl1.AddCategory("Global Common");
                 PropAttributeItem oATI = new PropAttributeItem("Apply a change to all windowsets", sValue);
-                oATI.Type = PropAttributeType.List;
+                oATI.Type = PropAttributeType.DropList;
                 oATI.Locked = false;
                 oATI.ID = System.Guid.NewGuid();
                 oATI.Values.Add("No");
@@ -2430,7 +2430,7 @@ namespace WeltaRia.DEC
                 // Apply image
                 sValue = "";
                 oApplyImageProp = new PropAttributeItem(APPLY_IMAGE_LABEL, sValue);
-                oApplyImageProp.Type = PropAttributeType.Command;
+                oApplyImageProp.Type = PropAttributeType.CustomA;
                 oWGQT = new WindowCommonQuestionTag();
                 oWGQT.oType = WindowCommonEnum.ApplyImage;
                 oWGQT.oWL = TargetWindows;
@@ -2446,7 +2446,7 @@ namespace WeltaRia.DEC
                 // Reset apply image
                 sValue = "";
                 oApplyImageProp = new PropAttributeItem(APPLY_IMAGE_RESET_LABEL, sValue);
-                oApplyImageProp.Type = PropAttributeType.Command;
+                oApplyImageProp.Type = PropAttributeType.CustomA;
                 oWGQT = new WindowCommonQuestionTag();
                 oWGQT.oType = WindowCommonEnum.ResetAppliedImage;
                 oWGQT.oWL = TargetWindows;

@@ -335,7 +335,7 @@ namespace WeltaRia.DEC
                 PropAttributeItem oPAIApplyStandard;
                 // ADD CURRENT STATUS
                 oParentAttributeItem = new PropAttributeItem("Status - " + oW.WhatIsTheStandardStatus(), "");
-                oParentAttributeItem.Type = PropAttributeType.Label;
+                oParentAttributeItem.Type = PropAttributeType.StaticText;
                 oParentAttributeItem.Values.Add("hey fix me");
                 WindowQuestionTag oWQT_ADD_STATUS = new WindowQuestionTag();
                 oWQT_ADD_STATUS.eType = WindowQuestionType.StatusStandard;
@@ -354,7 +354,7 @@ namespace WeltaRia.DEC
 
                 // ADD STANDARD CONTROL
                 oPAIApplyStandard = new PropAttributeItem("Apply Standard", "");
-                oPAIApplyStandard.Type = PropAttributeType.Button;
+                oPAIApplyStandard.Type = PropAttributeType.CustomA;
                 foreach (Standard oS in oStandardList)
                 {
                     if (oS.Visible)
@@ -452,9 +452,9 @@ namespace WeltaRia.DEC
             m_oPCIDimensionExpanded[sPath] = oPCIDimension.Expanded;
             foreach (PropAttributeItem oPAI in oPCIDimension.AttributePropItems)
             {
-                if (oPAI.Type == PropAttributeType.Heading)
+                if (oPAI.Type == PropAttributeType.SubCategory)
                 {
-                    // A Heading item holds its sub-category as its first value. That is the only
+                    // A SubCategory item holds its sub-category as its first value. That is the only
                     // way the recursion reaches nested categories.
                     SaveDimensionsExpandedState((PropCategoryItem)oPAI.Values[0], sPath + "||");
                 }
@@ -482,7 +482,7 @@ namespace WeltaRia.DEC
             }
             foreach (PropAttributeItem oPAI in oPCIDimension.AttributePropItems)
             {
-                if (oPAI.Type == PropAttributeType.Heading)
+                if (oPAI.Type == PropAttributeType.SubCategory)
                 {
                     RestoreDimensionsExpandedState((PropCategoryItem)oPAI.Values[0], sPath + "||");
                 }
@@ -843,7 +843,7 @@ namespace WeltaRia.DEC
             {
                 PropAttributeItem oFacingPAI = new PropAttributeItem("Facing", oWS.Facing.ToString());
                 oFacingPAI.ID = WeltaRia.BusinessLogic.BusinessLogicQandA.GetStaticWSPropID(oWS.ID, 1, m_oStaticPropIDs);
-                oFacingPAI.Type = PropAttributeType.List;
+                oFacingPAI.Type = PropAttributeType.DropList;
                 oFacingPAI.Values.Add(FacingTypes.Left.ToString());
                 oFacingPAI.Values.Add(FacingTypes.Right.ToString());
                 WindowSetQuestionTag oWSQT = new WindowSetQuestionTag();
@@ -866,7 +866,7 @@ namespace WeltaRia.DEC
                 string s = oWS.GrowSize ? WeltaRia.BusinessLogic.Resources.Strings.GrowAsNeeded : WeltaRia.BusinessLogic.Resources.Strings.KeepSize;
                 PropAttributeItem oGrowSizePAI = new PropAttributeItem(WeltaRia.BusinessLogic.Resources.Strings.Sizing, s);
                 oGrowSizePAI.ID = WeltaRia.BusinessLogic.BusinessLogicQandA.GetStaticWSPropID(oWS.ID, 2, m_oStaticPropIDs);
-                oGrowSizePAI.Type = PropAttributeType.List;
+                oGrowSizePAI.Type = PropAttributeType.DropList;
                 oGrowSizePAI.Values.Add(WeltaRia.BusinessLogic.Resources.Strings.GrowAsNeeded);
                 oGrowSizePAI.Values.Add(WeltaRia.BusinessLogic.Resources.Strings.KeepSize);
                 WindowSetQuestionTag oWSQT = new WindowSetQuestionTag();
@@ -937,13 +937,13 @@ namespace WeltaRia.DEC
             oPAI.ID = BusinessLogicQandA.GetStaticWSPropID(WS.ID, (int)CoordinateType, StaticPropIDs);
             if (IsOverride)
             {
-                oPAI.Type = PropAttributeType.List;
+                oPAI.Type = PropAttributeType.DropList;
                 oPAI.Values.Add("False");
                 oPAI.Values.Add("True");
             }
             else
             {
-                oPAI.Type = PropAttributeType.String;
+                oPAI.Type = PropAttributeType.EditText;
             }
             WindowSetQuestionTag oWSQT = new WindowSetQuestionTag();
             oWSQT.eType = CoordinateType;
@@ -1052,7 +1052,7 @@ namespace WeltaRia.DEC
                 PropAttributeItem oTTPAI = new PropAttributeItem("Measurement Type",
                     oWG.ParadigmPlusAppConfig.TipToTipTypesWrapper.GetName(oWS.TipToTipType));
                 oTTPAI.ID = WeltaRia.BusinessLogic.BusinessLogicQandA.GetStaticWSPropID(oWS.ID, 5, m_oStaticPropIDs);
-                oTTPAI.Type = PropAttributeType.List;
+                oTTPAI.Type = PropAttributeType.DropList;
                 foreach (string s in BusinessLogicQandA.GetAvailableMeasurementEntryTypesDisplayNames(null, oWS, oWG.ParadigmPlusAppConfig.TipToTipTypesWrapper))
                 {
                     oTTPAI.Values.Add(s);
@@ -1096,7 +1096,7 @@ namespace WeltaRia.DEC
 
                     //add dimension name and current answer to PropControl
                     oPAI = new PropAttributeItem(oD.DisplayName, s);
-                    oPAI.Type = PropAttributeType.List;
+                    oPAI.Type = PropAttributeType.DropList;
                     oPAI.Tag = oWSQT;
                     //add info link if available
                     if (oD.InfoLinkDefined() && oD.InfoLinkIconDefined())
@@ -1158,7 +1158,7 @@ namespace WeltaRia.DEC
 
                     //add dimension name and current answer to PropControl
                     oPAI = new PropAttributeItem(oD.DisplayName, s);
-                    oPAI.Type = PropAttributeType.String;
+                    oPAI.Type = PropAttributeType.EditText;
                     oPAI.Tag = oWSQT;
                     //add info link if available
                     if (oD.InfoLinkDefined() && oD.InfoLinkIconDefined())
@@ -1250,7 +1250,7 @@ namespace WeltaRia.DEC
 
                     //add dimension name and current answer to PropControl
                     oPAI = new PropAttributeItem(oD.DisplayName, s);
-                    oPAI.Type = PropAttributeType.List;
+                    oPAI.Type = PropAttributeType.DropList;
                     oPAI.Tag = oWSQT;
                     oPAI.Locked = oD.Locked;
                     oPAI.ID = oD.DimensionID;
@@ -1309,7 +1309,7 @@ namespace WeltaRia.DEC
 
                     //add dimension name and current answer to PropControl
                     oPAI = new PropAttributeItem(oD.DisplayName, s);
-                    oPAI.Type = PropAttributeType.String;
+                    oPAI.Type = PropAttributeType.EditText;
                     oPAI.Tag = oWSQT;
                     oPAI.Locked = oD.Locked;
                     oPAI.ID = oD.DimensionID;
@@ -1403,7 +1403,7 @@ namespace WeltaRia.DEC
                 string s = oWG.GrowSize ? WeltaRia.BusinessLogic.Resources.Strings.GrowAsNeeded : WeltaRia.BusinessLogic.Resources.Strings.KeepSize;
                 PropAttributeItem oGrowSizePAI = new PropAttributeItem(WeltaRia.BusinessLogic.Resources.Strings.Sizing, s);
                 oGrowSizePAI.ID = m_gKeepGrowID;
-                oGrowSizePAI.Type = PropAttributeType.List;
+                oGrowSizePAI.Type = PropAttributeType.DropList;
                 oGrowSizePAI.Values.Add(WeltaRia.BusinessLogic.Resources.Strings.GrowAsNeeded);
                 oGrowSizePAI.Values.Add(WeltaRia.BusinessLogic.Resources.Strings.KeepSize);
                 WindowGroupQuestionTag oWSQT = new WindowGroupQuestionTag();
@@ -1430,7 +1430,7 @@ namespace WeltaRia.DEC
         private void AddWindowGroupDimension(PropCategoryItem oDimCat, WindowGroupQuestionTag oWGQT)
         {
             string s;
-            PropAttributeType oType = PropAttributeType.Static;
+            PropAttributeType oType = PropAttributeType.StaticText;
             ArrayList oValues = new ArrayList();
             bool Readonly = false;
 
@@ -1516,7 +1516,7 @@ namespace WeltaRia.DEC
                 PropAttributeItem oTTPAI = new PropAttributeItem("Measurement Type",
                     oWG.ParadigmPlusAppConfig.TipToTipTypesWrapper.GetName(oWG.TipToTipType));
                 oTTPAI.ID = m_gTipToTipID;
-                oTTPAI.Type = PropAttributeType.List;
+                oTTPAI.Type = PropAttributeType.DropList;
                 foreach (string s in BusinessLogicQandA.GetAvailableMeasurementEntryTypesDisplayNames(oWG, null, oWG.ParadigmPlusAppConfig.TipToTipTypesWrapper))
                 {
                     oTTPAI.Values.Add(s);
@@ -1601,7 +1601,7 @@ namespace WeltaRia.DEC
                 m_oPCIAdditional.Visible = ShowQuestions;
 
                 PropAttributeItem m_oMirrorPAI = new PropAttributeItem("Mirror", sf);
-                m_oMirrorPAI.Type = PropAttributeType.List;
+                m_oMirrorPAI.Type = PropAttributeType.DropList;
                 m_oMirrorPAI.Values.Add("No");
                 m_oMirrorPAI.Values.Add("Yes");
                 m_oMirrorPAI.ID = gIDMirror;
@@ -1629,7 +1629,7 @@ namespace WeltaRia.DEC
                 PropCategoryItem oStartXPCI = new PropCategoryItem("StartX");
                 PropAttributeItem oStartXPAI = new PropAttributeItem("StartX", oW.StartX.ToString());
                 oStartXPAI.ID = m_gStartXID;
-                oStartXPAI.Type = PropAttributeType.String;
+                oStartXPAI.Type = PropAttributeType.EditText;
                 WindowQuestionTag oWQT = new WindowQuestionTag();
                 oWQT.eType = WindowQuestionType.StartX;
                 oStartXPAI.Tag = oWQT;
@@ -1657,7 +1657,7 @@ namespace WeltaRia.DEC
                 PropCategoryItem oFacingPCI = new PropCategoryItem("Facing");
                 PropAttributeItem oFacingPAI = new PropAttributeItem("Facing", oW.Facing.ToString());
                 oFacingPAI.ID = m_gFacingID;
-                oFacingPAI.Type = PropAttributeType.List;
+                oFacingPAI.Type = PropAttributeType.DropList;
                 oFacingPAI.Values.Add(FacingTypes.Left.ToString());
                 oFacingPAI.Values.Add(FacingTypes.Right.ToString());
                 WindowQuestionTag oWQT = new WindowQuestionTag();
@@ -1738,7 +1738,7 @@ namespace WeltaRia.DEC
                 {
                     oPAI = new PropAttributeItem("Grille Type", s);
                 }
-                oPAI.Type = PropAttributeType.List;
+                oPAI.Type = PropAttributeType.DropList;
                 oPAI.BackGroundColor = WeltaRia.CommonFunctions.GetBackgroundColorForStopType(oW != null && oW.GrilleQuestionGroup != null ? oW.GrilleQuestionGroup.GrilleTypeQuestion.StopType : ZALDETIA.CommonLibrary.StopTypeEnum.normal, oWG.ParadigmPlusAppConfig.UseGrayBackgroundForLockedFields && oPAI.Locked);
                 // Each visible grille app overwrites the item ID, so the item ends up with the ID
                 // of the last visible app, or a default ID when none is visible.
@@ -1812,7 +1812,7 @@ namespace WeltaRia.DEC
                 {
                     oPAI = new PropAttributeItem("Grille Pattern", s);
                 }
-                oPAI.Type = PropAttributeType.List;
+                oPAI.Type = PropAttributeType.DropList;
 
                 // This colour is always overwritten by the stop-type colour set on the next line.
                 if (m_bGrillePatternBackgroundIndication)
@@ -1882,7 +1882,7 @@ namespace WeltaRia.DEC
                 if (oW.GrilleEngine.HasConnectionPointsWindow(oW))
                 {
                     oPAI = new PropAttributeItem("Connection Points", "");
-                    oPAI.Type = PropAttributeType.Button;
+                    oPAI.Type = PropAttributeType.CustomA;
                     oWQT = new WindowQuestionTag();
                     oWQT.eType = WindowQuestionType.GrilleConnectionPoints;
                     oWQT.oQ = null;
@@ -1918,7 +1918,7 @@ namespace WeltaRia.DEC
 
                 // Add Select Image
                 oPAI = new PropAttributeItem(APPLY_IMAGE_LABEL, "");
-                oPAI.Type = PropAttributeType.Button;
+                oPAI.Type = PropAttributeType.CustomA;
                 oWQT = new WindowQuestionTag();
                 oWQT.eType = WindowQuestionType.ApplyImage;
                 oWQT.oQ = null;
@@ -1934,7 +1934,7 @@ namespace WeltaRia.DEC
 
                 // Add Reset Image
                 oPAI = new PropAttributeItem(APPLY_IMAGE_RESET_LABEL, "");
-                oPAI.Type = PropAttributeType.Button;
+                oPAI.Type = PropAttributeType.CustomA;
                 oWQT = new WindowQuestionTag();
                 oWQT.eType = WindowQuestionType.ResetAppliedImage;
                 oWQT.oQ = null;
@@ -1950,7 +1950,7 @@ namespace WeltaRia.DEC
 
                 // Add Display Path
                 oPAI = new PropAttributeItem(APPLY_IMAGE_PATH_LABEL, s);
-                oPAI.Type = PropAttributeType.Static;
+                oPAI.Type = PropAttributeType.StaticText;
                 oPAI.Locked = true;
                 if (m_gFirstUnlockedWindowAttribute == Guid.Empty && !oPAI.Locked)
                 {
@@ -1978,7 +1978,7 @@ namespace WeltaRia.DEC
         {
             string slAnswer;
             bool Readonly = false;
-            PropAttributeType oType = PropAttributeType.Static;
+            PropAttributeType oType = PropAttributeType.StaticText;
             ArrayList oValues = new ArrayList();
 
             //format the answer for display
@@ -2151,7 +2151,7 @@ namespace WeltaRia.DEC
                             oPAI_Room.ID = GetWrappingPropID(oMWG.ID, oMWG.ID);
                             oPCI.ID = GetWrappingCatID(oMWG.ID, oPAI_Room.ID);
                             oPAI_Room.DataType = PropDataType.Character;
-                            oPAI_Room.Type = PropAttributeType.String;
+                            oPAI_Room.Type = PropAttributeType.EditText;
                             oPAI_Room.MaxLength = oWG.ParadigmPlusAppConfig.CommentRoomFieldLength;
                             WeltaRia.Wrap.WrapQuestionControlB.WrapQuestionTag oWQT = 
                                 new WeltaRia.Wrap.WrapQuestionControlB.WrapQuestionTag();
@@ -2181,7 +2181,7 @@ namespace WeltaRia.DEC
         private void AddWrapQuestion(Question oQ, WeltaRia.Wrap.WrapQuestionControlB.WrapQuestionTag oWQT, PropCategoryItem oPCI, int mullIndex)
         {
             string slAnswer;
-            PropAttributeType oType = PropAttributeType.String;
+            PropAttributeType oType = PropAttributeType.EditText;
             ArrayList oValues = new ArrayList();
 
             switch (oQ.QuestionType)
@@ -2189,7 +2189,7 @@ namespace WeltaRia.DEC
                 // MS Q's
                 case QuestionTypes.MultiChoiceNumeric:
 
-                    oType = PropAttributeType.List;
+                    oType = PropAttributeType.DropList;
 
                     if (oQ.CurrentAnswer == null)
                     {
@@ -2216,14 +2216,14 @@ namespace WeltaRia.DEC
                     }
                     break;
                 case QuestionTypes.FreeNumeric:
-                    oType = PropAttributeType.String;
+                    oType = PropAttributeType.EditText;
                     if (oQ.CurrentFloatValue == -1)
                         slAnswer = String.Empty;
                     else
                         slAnswer = ZALDETIA.CommonLibrary.GeneralMath.DoFrontEndConversion(m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, oQ.UOMConversion, m_oNumericDisplayParameters.FractionTolerance, oQ.CurrentFloatValue);
                     break;
                 case QuestionTypes.MultiChoiceText:
-                    oType = PropAttributeType.List;
+                    oType = PropAttributeType.DropList;
                     //format the answer for display
                     if (oQ.CurrentAnswer == null)
                     {
@@ -2248,7 +2248,7 @@ namespace WeltaRia.DEC
                 case QuestionTypes.FreeText:
 
 
-                    oType = PropAttributeType.String;
+                    oType = PropAttributeType.EditText;
                     if (oQ.CurrentStringValue == "")
                         slAnswer = "";
                     else
@@ -2375,7 +2375,7 @@ namespace WeltaRia.DEC
         {
             string slAnswer;
             bool Readonly = false;
-            PropAttributeType oType = PropAttributeType.Static;
+            PropAttributeType oType = PropAttributeType.StaticText;
             ArrayList oValues = new ArrayList();
 
             slAnswer = PropControlHelper.GetDimensionAnswerString(oD, m_sMixedAnswerLabel, Common, oValues, ref oType, ref Readonly, m_oNumericDisplayParameters);

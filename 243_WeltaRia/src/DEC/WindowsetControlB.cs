@@ -193,7 +193,7 @@ namespace WeltaRia.DEC
 
                 //Status
                 oPAI = new PropAttributeItem("Status - " + oWS.WhatIsTheStandardStatus(), "");
-                oPAI.Type = PropAttributeType.StatusButton;
+                oPAI.Type = PropAttributeType.StaticText;
                 oPAI.Values.Add("hey fix me");
                 WindowSetQuestionTag oWSQT;
                 oWSQT.eType = WindowSetQuestionEnum.StatusStandard;
@@ -204,7 +204,7 @@ namespace WeltaRia.DEC
 
                 //standard button
                 oPAI = new PropAttributeItem("Apply Standard", "");
-                oPAI.Type = PropAttributeType.Button;
+                oPAI.Type = PropAttributeType.CustomA;
 
                 foreach (Standard oS in oSL)
                 {
@@ -258,7 +258,7 @@ namespace WeltaRia.DEC
 					//FACING
 					PropAttributeItem oPAI = new PropAttributeItem("Facing", oWS.Facing.ToString());
 					oPAI.ID = FACING_QUESTION_ID;
-					oPAI.Type = PropAttributeType.List;
+					oPAI.Type = PropAttributeType.DropList;
 					oPAI.Values.Add(FacingTypes.Left.ToString());
 					oPAI.Values.Add(FacingTypes.Right.ToString());
 					WindowSetQuestionTag oWSQT;
@@ -274,7 +274,7 @@ namespace WeltaRia.DEC
 					string sData =  oWS.GrowSize ? BusinessLogic.Resources.Strings.GrowAsNeeded : BusinessLogic.Resources.Strings.KeepSize;
 					PropAttributeItem oPAI = new PropAttributeItem(BusinessLogic.Resources.Strings.Sizing, sData);
 					oPAI.ID = KEEPGROW_QUESTION_ID;
-					oPAI.Type = PropAttributeType.List;
+					oPAI.Type = PropAttributeType.DropList;
 					oPAI.Values.Add(BusinessLogic.Resources.Strings.GrowAsNeeded);
 					oPAI.Values.Add(BusinessLogic.Resources.Strings.KeepSize);
 					WindowSetQuestionTag oWSQT = new WindowSetQuestionTag();
@@ -301,7 +301,7 @@ namespace WeltaRia.DEC
 				//Left
 				PropAttributeItem oPAI = new PropAttributeItem("Left", GeneralMath.DoFrontEndConversion(m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, true, m_oNumericDisplayParameters.FractionTolerance, oWS.StartX, true));
 				oPAI.ID = STARTX_QUESTION_ID;
-				oPAI.Type = PropAttributeType.Text;
+				oPAI.Type = PropAttributeType.EditText;
 				WindowSetQuestionTag oWSQT;
 	
 				oWSQT = new WindowSetQuestionTag();
@@ -324,7 +324,7 @@ namespace WeltaRia.DEC
 				}
 				oPAI = new PropAttributeItem("Right", GeneralMath.DoFrontEndConversion(m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, true, m_oNumericDisplayParameters.FractionTolerance, fXValue, true));
 				oPAI.ID = ENDX_QUESTION_ID;
-				oPAI.Type = PropAttributeType.Text;
+				oPAI.Type = PropAttributeType.EditText;
 				oWSQT = new WindowSetQuestionTag();
 				oWSQT.eType = WindowSetQuestionEnum.EndX;
 				oWSQT.oD = null;
@@ -335,7 +335,7 @@ namespace WeltaRia.DEC
 				//Bottom
 				oPAI = new PropAttributeItem("Bottom", GeneralMath.DoFrontEndConversion(m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, true, m_oNumericDisplayParameters.FractionTolerance, oWS.StartY, true));
 				oPAI.ID = STARTY_QUESTION_ID;
-				oPAI.Type = PropAttributeType.Text;
+				oPAI.Type = PropAttributeType.EditText;
 				oWSQT = new WindowSetQuestionTag();
 				oWSQT.eType = WindowSetQuestionEnum.StartY;
 				oWSQT.oD = null;
@@ -355,7 +355,7 @@ namespace WeltaRia.DEC
 				}
 				oPAI = new PropAttributeItem("Top", GeneralMath.DoFrontEndConversion(m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, true, m_oNumericDisplayParameters.FractionTolerance, fXValue, true));
 				oPAI.ID = ENDY_QUESTION_ID;
-				oPAI.Type = PropAttributeType.Text;
+				oPAI.Type = PropAttributeType.EditText;
 				oWSQT = new WindowSetQuestionTag();
 				oWSQT.eType = WindowSetQuestionEnum.EndY;
 				oWSQT.oD = null;
@@ -375,7 +375,7 @@ namespace WeltaRia.DEC
 					//startx
 					PropAttributeItem oPAI = new PropAttributeItem("StartX", oWS.StartX.ToString());
 					oPAI.ID = STARTX_QUESTION_ID;
-					oPAI.Type = PropAttributeType.Text;
+					oPAI.Type = PropAttributeType.EditText;
 					WindowSetQuestionTag oWSQT;
 	
 					oWSQT = new WindowSetQuestionTag();
@@ -389,7 +389,7 @@ namespace WeltaRia.DEC
 
 					oPAI = new PropAttributeItem("StartX Override", oWS.XOffSetOverRide.ToString());
 					oPAI.ID = OVERRIDE_STARTX_QUESTION_ID;
-					oPAI.Type = PropAttributeType.List;
+					oPAI.Type = PropAttributeType.DropList;
 					oPAI.Values.Add("False");
 					oPAI.Values.Add("True");
 					oWSQT = new WindowSetQuestionTag();
@@ -407,7 +407,7 @@ namespace WeltaRia.DEC
 					//startY
 					PropAttributeItem oPAI = new PropAttributeItem("StartY", oWS.StartY.ToString());
 					oPAI.ID = STARTY_QUESTION_ID;
-					oPAI.Type = PropAttributeType.Text;
+					oPAI.Type = PropAttributeType.EditText;
 					WindowSetQuestionTag oWSQT;
 	
 					oWSQT = new WindowSetQuestionTag();
@@ -419,7 +419,7 @@ namespace WeltaRia.DEC
 
 					oPAI = new PropAttributeItem("StartY Override", oWS.YOffSetOverRide.ToString());
 					oPAI.ID = OVERRIDE_STARTY_QUESTION_ID;
-					oPAI.Type = PropAttributeType.List;
+					oPAI.Type = PropAttributeType.DropList;
 					oPAI.Values.Add("False");
 					oPAI.Values.Add("True");
 					oWSQT = new WindowSetQuestionTag();
@@ -554,7 +554,7 @@ namespace WeltaRia.DEC
 			{
                 PropAttributeItem oPAI = new PropAttributeItem("Measurement Type", AppConfig.TipToTipTypesWrapper.GetName(oWS.TipToTipType));
 				oPAI.ID = TIPTOTIP_QUESTION_ID;
-				oPAI.Type = PropAttributeType.List;
+				oPAI.Type = PropAttributeType.DropList;
 
                 foreach( string pCurrentMeasurementType in BusinessLogicQandA.GetAvailableMeasurementEntryTypesDisplayNames(null, oWS, AppConfig.TipToTipTypesWrapper))
 				{
@@ -595,7 +595,7 @@ namespace WeltaRia.DEC
 						sText = GeneralMath.DoFrontEndConversion(m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, oD.ConvertUOM, m_oNumericDisplayParameters.FractionTolerance, oD.CurrentAnswer.DisplayName);
 					}
 					oPAI = new PropAttributeItem(oD.DisplayName, sText);
-					oPAI.Type = PropAttributeType.List;
+					oPAI.Type = PropAttributeType.DropList;
 					oPAI.Tag = oWSQT;
 					
 					if (oD.InfoLinkDefined() && oD.InfoLinkIconDefined())
@@ -673,7 +673,7 @@ namespace WeltaRia.DEC
 					}
 
 					oPAI = new PropAttributeItem(oD.DisplayName, sText);
-					oPAI.Type = PropAttributeType.Text;
+					oPAI.Type = PropAttributeType.EditText;
 					oPAI.Tag = oWSQT;
 
 					if (oD.InfoLinkDefined() && oD.InfoLinkIconDefined())
@@ -772,7 +772,7 @@ namespace WeltaRia.DEC
 						sText = GeneralMath.DoFrontEndConversion(m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, oD.ConvertUOM, m_oNumericDisplayParameters.FractionTolerance, oD.CurrentAnswer.DisplayName);
 					}
 					oPAI = new PropAttributeItem(oD.DisplayName, sText);
-					oPAI.Type = PropAttributeType.List;
+					oPAI.Type = PropAttributeType.DropList;
 					oPAI.Tag = oWSQT;
 					oPAI.Locked = oD.Locked;
 
@@ -831,7 +831,7 @@ namespace WeltaRia.DEC
 					}
 
 					oPAI = new PropAttributeItem(oD.DisplayName, sText);
-					oPAI.Type = PropAttributeType.Text;
+					oPAI.Type = PropAttributeType.EditText;
 					oPAI.Tag = oWSQT;
 					oPAI.Locked = oD.Locked;
 					oPAI.ID = oD.DimensionID;

@@ -94,7 +94,7 @@ namespace WeltaRia.Wrap
                 PropAttributeItem oPAI_Room = new PropAttributeItem(m_oAppConfig.CommentRoomFieldTitle, oMWG.CommonDLL.CommentRoomField);
                 oPAI_Room.ID = oMWG.ID;
                 oPAI_Room.DataType = PropDataType.Character;
-                oPAI_Room.Type = PropAttributeType.String;
+                oPAI_Room.Type = PropAttributeType.EditText;
                 oPAI_Room.MaxLength = m_oAppConfig.CommentRoomFieldLength;
                 WrapQuestionTag oWQT = new WrapQuestionTag();
                 oWQT.gMullWindowGroupID = oMWG.ID;
@@ -108,13 +108,13 @@ namespace WeltaRia.Wrap
         private void AddWrapQuestion(Question oQ, WrapQuestionTag oWQT, PropCategoryItem oPCI)
         {
             string sAnswer;
-            PropAttributeType oType = PropAttributeType.String;
+            PropAttributeType oType = PropAttributeType.EditText;
             ArrayList oValues = new ArrayList();
             switch (oQ.QuestionType)
             {
                 case QuestionTypes.MultiChoiceNumeric:
                 case QuestionTypes.MultiChoiceText:
-                    oType = PropAttributeType.List;
+                    oType = PropAttributeType.DropList;
                     sAnswer = oQ.CurrentAnswer == null ? string.Empty : oQ.CurrentAnswer.DisplayName;
                     foreach (Answer a in oQ.Answers.GetVisibleAnswers())
                     {

@@ -167,7 +167,7 @@ namespace WeltaRia.DEC
                     // The button labels must match the case labels in ctlPropControl_ButtonClick
                     // exactly, or clicks fall through to the default case and do nothing.
                     PropAttributeItem myBtn = new PropAttributeItem("Select Groove Type", string.Empty);
-                    myBtn.Type = PropAttributeType.Button;
+                    myBtn.Type = PropAttributeType.CustomA;
                     myBtn.Values.Add(SourceGroove);
                     this.ctlPropControl.AddCategoryAttribute(PropCatagoryID, ref myBtn);
 
@@ -178,7 +178,7 @@ namespace WeltaRia.DEC
                         this.ctlPropControl.AddCategoryAttribute(PropCatagoryID, ref newAttribute); 
 
                         myBtn = new PropAttributeItem("Select Metal Material", string.Empty);
-                        myBtn.Type = PropAttributeType.Button;
+                        myBtn.Type = PropAttributeType.CustomA;
                         myBtn.Values.Add(SourceGroove);
                         this.ctlPropControl.AddCategoryAttribute(PropCatagoryID, ref myBtn);
 

@@ -77,7 +77,7 @@ Public Module EdgeFactory
         If IsNothing(prime) Then Return arcEdgeList
 
         Select Case prime.PrimeType
-            Case Primes.PrimeTypes.Line
+            Case Primes.PrimeTypes.DrawLine
                 If LineHasLength(prime.X1, prime.Y1, prime.X2, prime.Y2) Then
                     arcEdge = BuildEdge(New PointF(prime.X1, prime.Y1), _
                                         New PointF(prime.X2, prime.Y2), _
@@ -85,7 +85,7 @@ Public Module EdgeFactory
                     If arcEdge IsNot Nothing Then _
                         arcEdgeList.Add(arcEdge)
                 End If
-            Case Primes.PrimeTypes.Arc
+            Case Primes.PrimeTypes.DrawArc
                 Dim temparc = DirectCast(prime, Primes.DrawArc)
                 Dim arc As New ArcPrime(temparc)
                 If ArcHasLength(arc) Then
@@ -93,7 +93,7 @@ Public Module EdgeFactory
                     If arcEdge IsNot Nothing Then _
                         arcEdgeList.Add(arcEdge)
                 End If
-            Case Primes.PrimeTypes.Rectangle
+            Case Primes.PrimeTypes.DrawRectangle
                 Dim square = DirectCast(prime, Primes.DrawRectangle)
                 ' Both sides must exceed 0.001. The sides run X1,Y1 → X1,Y2 → X2,Y2 → X2,Y1 and
                 ' back, so each edge starts where the previous one ends.
@@ -112,7 +112,7 @@ Public Module EdgeFactory
                                               scaleData))
                 End If
 
-            Case Primes.PrimeTypes.Region
+            Case Primes.PrimeTypes.DrawRegion
                 Dim reg = DirectCast(prime, Primes.DrawRegion)
                 For Each item As Primes.DrawRegion.RegionItem In reg.RegionItems
                     arcEdge = BuildEdge(item, scaleData)

@@ -154,7 +154,7 @@ namespace ZALDETIA.ApplicationObject
 					break;
 
 				case 5:
-					iImageIndex = System.Convert.ToInt32( LineItemControlImages.ServicePart );
+					iImageIndex = System.Convert.ToInt32( LineItemControlImages.XPServiceOrder );
 					break;
 
 				case 6:
@@ -162,11 +162,11 @@ namespace ZALDETIA.ApplicationObject
 					break;
 
 				case 7:
-					iImageIndex = System.Convert.ToInt32( LineItemControlImages.ViewImage );
+					iImageIndex = System.Convert.ToInt32( LineItemControlImages.XPViewImage );
 					break;
 
 				case 8:
-					iImageIndex = System.Convert.ToInt32( LineItemControlImages.ViewIcons );
+					iImageIndex = System.Convert.ToInt32( LineItemControlImages.XPViewIcons );
 					break;
 			}
 

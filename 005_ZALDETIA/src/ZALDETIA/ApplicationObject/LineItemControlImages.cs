@@ -47,11 +47,8 @@ namespace ZALDETIA.ApplicationObject
 		XPExtendedWarranty,
 		XPIsRemake,
 		Assessment,
-		// Names the master table images use: no image of its own (GetLineItemImage gives null), then the others' names.
+		// The name the master table images use for an item with no image of its own (GetLineItemImage gives null).
 		PayToAddTreeViewItem,
-		ServicePart = XPServiceOrder,
-		ViewImage = XPViewImage,
-		ViewIcons = XPViewIcons,
 		// Named by 232's line item rows (the image zoom icon, the repriced line and special unit drawing icons).
 		ImageZoom = PayToAddTreeViewItem + 1,
 		ImageZoomSkip,

@@ -65,7 +65,6 @@ namespace DorroTo.RenderControl.DrawDXF.Autocad
 		Measurement=42,
 		LineType=48 ,
 		Rotation=50,
-		StartAngle=50,
 		EndAngle=51,
 		DimensionType=70,
 		AttachmentPoint=71,

@@ -797,9 +797,9 @@ namespace DorroTo.RenderControl.DrawDXF.Autocad
                         bRet = true;
                         m_oCenterZ.Value = pair.Value;
                         break;
-                    // Start and end angles are matched through EGraphicObjGroupCodes. Their
-                    // constructors use EArcGroupCodes, so those values must agree.
-                    case EGraphicObjGroupCodes.StartAngle:
+                    // Start and end angles are matched through EGraphicObjGroupCodes (the start angle is its
+                    // Rotation, code 50). Their constructors use EArcGroupCodes, so those values must agree.
+                    case EGraphicObjGroupCodes.Rotation:
                         bRet = true;
                         m_oStartAngle.Value = pair.Value;
                         break;

@@ -354,7 +354,7 @@ namespace WeltaRia.CentralizedContacts
 						break;
 				}
 				PropAttributeItem propItem = new PropAttributeItem(m_txt, item.Value);
-				propItem.Type = PropAttributeType.StringType;
+				propItem.Type = PropAttributeType.EditText;
 				propItem.ID = Guid.NewGuid();
 				// The SearchParm rides on the grid entry, so DoSearch(bool) can write the typed
 				// value back into the same object.

@@ -495,7 +495,7 @@ namespace WeltaRia.CentralizedContacts
             foreach (ConfigurationData cd in alList)
             {
                 DorroTo.PropControl.PropAttributeItem tb = new DorroTo.PropControl.PropAttributeItem(cd.Name, cd.Value);
-                tb.Type = PropAttributeType.TextBox;
+                tb.Type = PropAttributeType.EditText;
                 tb.ID = System.Guid.NewGuid();
                 // Store the ConfigurationData item in the tag.
                 tb.Tag = cd;

@@ -334,7 +334,7 @@ namespace WeltaRia.WarmStart
 			bool addingFirstWindow;
 			// Unit type CU with an empty Guid and null extras adds the window set with its
 			// defaulting rules.
-			m_AppLogic.RunLogicForWindowSetAdd(out addingFirstWindow, ref oWindowGroup, selectedWindowSetObject, EUnitType.CU, null, Guid.Empty, null);
+			m_AppLogic.RunLogicForWindowSetAdd(out addingFirstWindow, ref oWindowGroup, selectedWindowSetObject, EUnitType.Custom, null, Guid.Empty, null);
 
 			//verify there are mulls in the screen, and rework all prior knowledge
 			m_AppLogic.PerformMullValidation(oWindowGroup, selectedWindowSetObject);

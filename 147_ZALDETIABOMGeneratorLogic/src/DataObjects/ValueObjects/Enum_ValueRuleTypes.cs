@@ -10,9 +10,6 @@ namespace ZALDETIA.BOMGenerator.Logic.DataObjects.ValueObjects
         StoredProcedure = 2,
         Compound = 3,
         CustomLogic = 4,
-        // The loaders and the select case logic name the standard rule so.
-        Standard = StandardRule,
-        StandardValue = StandardRule,
         // No rule type: a rule of it is not built.
         None = -1
     }

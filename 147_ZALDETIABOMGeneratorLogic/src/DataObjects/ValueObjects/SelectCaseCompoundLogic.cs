@@ -77,9 +77,9 @@ namespace ZALDETIA.BOMGenerator.Logic.DataObjects.ValueObjects
                 sRetStr += "S:";
 
                 // A non-standard value rule has no shared ID to refer to, so its literal value is
-                // written after [STDVAL]. The cast relies on RuleType StandardValue belonging to
+                // written after [STDVAL]. The cast relies on RuleType StandardRule belonging to
                 // StandardValueRule.
-                if (!oSelectValueRule.Standard && oSelectValueRule.RuleType == ValueRuleTypes.StandardValue)
+                if (!oSelectValueRule.Standard && oSelectValueRule.RuleType == ValueRuleTypes.StandardRule)
                 {
                     sRetStr += "[STDVAL]" + ((StandardValueRule)oSelectValueRule).Value;
                 }
@@ -104,7 +104,7 @@ namespace ZALDETIA.BOMGenerator.Logic.DataObjects.ValueObjects
                 // fixed.
                 if (oCaseElement.CaseOptionValueRule != null)
                 {
-                    if (!oCaseElement.CaseOptionValueRule.Standard && oCaseElement.CaseOptionValueRule.RuleType == ValueRuleTypes.StandardValue)
+                    if (!oCaseElement.CaseOptionValueRule.Standard && oCaseElement.CaseOptionValueRule.RuleType == ValueRuleTypes.StandardRule)
                     {
                         sRetStr += "[STDVAL]" + ((StandardValueRule)oCaseElement.CaseOptionValueRule).Value;
                     }
@@ -119,7 +119,7 @@ namespace ZALDETIA.BOMGenerator.Logic.DataObjects.ValueObjects
 
                 if (oCaseElement.CaseValueValueRule != null)
                 {
-                    if (!oCaseElement.CaseValueValueRule.Standard && oCaseElement.CaseValueValueRule.RuleType == ValueRuleTypes.StandardValue)
+                    if (!oCaseElement.CaseValueValueRule.Standard && oCaseElement.CaseValueValueRule.RuleType == ValueRuleTypes.StandardRule)
                     {
                         sRetStr += "[STDVAL]" + ((StandardValueRule)oCaseElement.CaseValueValueRule).Value;
                     }
@@ -141,7 +141,7 @@ namespace ZALDETIA.BOMGenerator.Logic.DataObjects.ValueObjects
                 // following ValueRule as the Final rule.
                 sRetStr += "F:";
 
-                if (!oFinalValueRule.Standard && oFinalValueRule.RuleType == ValueRuleTypes.StandardValue)
+                if (!oFinalValueRule.Standard && oFinalValueRule.RuleType == ValueRuleTypes.StandardRule)
                 {
                     sRetStr += "[STDVAL]" + ((StandardValueRule)oFinalValueRule).Value;
                 }

@@ -514,7 +514,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                         }
                         oRuleToUse.AndedRules = oCurAndedRules;
                         oCurAndedRules = new SimpleRuleList();
-                        oRuleToUse.Action = SRActions.DoNothing;
+                        oRuleToUse.Action = SRActions.None;
                         oCurOrRules.Add(oRuleToUse);
                         oRuleToUse = SetupNewRuleToUse();
                         bPreserveMultiQuestionRules = false;
