@@ -1294,7 +1294,7 @@ namespace WeltaRia
 			hashSourceSize = serialization.Length;
             return WebCommonEncryption.Hash.CalculateQuoteHashAsText(
                 serialization,
-                WebCommon.QuoteHashCodeType.QuoteHashCode,
+                WebCommon.QuoteHashCodeType.UnitConfiguration,
                 clsQuotation.GetQuoteHashTypeVersion(clone.Quote));
 		}
 		#endregion CalculateHashCode

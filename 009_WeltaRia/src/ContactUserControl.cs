@@ -856,7 +856,7 @@ namespace WeltaRia
 		{
 			clsUserList oUsers = new clsUserList();
 			// Manufacturer users are fetched in one call. Otherwise each user is looked up
-			// separately, and users whose lookup does not return SUCCESS are left out.
+			// separately, and users whose lookup does not return Success are left out.
 			if (m_oAppObject.User.Manufacturer)
 			{
 				oUsers = m_oAppObject.RemoteDataAccessSQL.GetUsersFromIDs(lUserIDs);
@@ -867,7 +867,7 @@ namespace WeltaRia
 				{
 					clsUser oUser = new clsUser();
 					oUser.UserID = gUser;
-					if (m_oAppObject.RemoteDataAccess.GetUser(ref oUser) == ReturnCodes.SUCCESS)
+					if (m_oAppObject.RemoteDataAccess.GetUser(ref oUser) == ReturnCodes.Success)
 					{
 						oUsers.Add(oUser);
 					}

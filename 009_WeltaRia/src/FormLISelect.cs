@@ -2682,18 +2682,18 @@ namespace WeltaRia
             bool bEditNoError = true;
             switch (oAppObject.RemoteDataAccessSQL.QuoteLocked(QuoteID))
             {
-                case LockReason.Unlocked:
+                case LockReason.NotLocked:
                     break;
-                case LockReason.LockedByThisUser:
+                case LockReason.LockedByCurrentUser:
                     break;
-                case LockReason.LockedByOtherUser:
+                case LockReason.LockedByAnotherUser:
                     bEditNoError = false;
                     String lockUser = oAppObject.RemoteDataAccessSQL.GetLockUserName(QuoteID);
                     DateTime lockTime = oAppObject.RemoteDataAccessSQL.GetLockTime(QuoteID);
                     ZALDETIABox.Show(CenterpointResources.Strings.ThisQuoteIsBeingEditedBy + lockUser + ".\n It was locked at " + lockTime + ".\n",
                                 CenterpointResources.Strings.Locked);
                     break;
-                case LockReason.StagedForProcess:
+                case LockReason.LockedForProcessing:
                     bEditNoError = false;
                     ZALDETIABox.Show(
                         CenterpointResources.Strings.TheQuoteIsBeingProcessedOrHasBeenQueuedForProcessingPleaseTryAgainInAFewMoments,

@@ -68,7 +68,7 @@ namespace WeltaRia
 			DateTime dealerTimeStamp = m_oAppObject.LocalDataAccess.GetLastUpdateTime(quoteID);
 			DateTime serverTimeStamp = new DateTime();
 			ReturnCodes code = m_oAppObject.RemoteDataAccess.GetQuoteLastUpdated(quoteID, ref serverTimeStamp);
-			if (code == ReturnCodes.RDALastWriteForQuoteReturned && serverTimeStamp > dealerTimeStamp)
+			if (code == ReturnCodes.Success && serverTimeStamp > dealerTimeStamp)
 			{
 				retval = true;
 			}

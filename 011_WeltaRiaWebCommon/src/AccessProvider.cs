@@ -90,53 +90,21 @@ namespace WeltaRia.WebCommon
         BRAND_FILTERING_RULES_DISABLED_ON_ORDER_SITE,
         // Other names the data access uses for the codes above (same values). Keep them last:
         // a member without a value after them would take the number after the alias.
-        SUCCESS = Success, SUCCESSFUL = Success, success = Success, LoginSuccessful = Success,
-        LOGIN_SUCCESS = Success, LOGIN_SUCCESSFUL = Success, DataSucessfullyLoaded = Success,
-        InvalidSession = InvalidSessionID, INVALIDSESSION = InvalidSessionID, INVALIDSESSIONID = InvalidSessionID,
-        InvalidSessionKey = InvalidSessionID, InvalidUserSession = InvalidSessionID, SESSION_TIMED_OUT = InvalidSessionID,
-        SESSION_HAS_EXPIRED = InvalidSessionID, WebLoggedOut = InvalidSessionID, NotLoggedIn = InvalidSessionID,
-        UserIsNotLoggedIn = InvalidSessionID, USER_NEEDS_LOGIN = InvalidSessionID, LOGINNEEDED = InvalidSessionID,
-        NotAuthenticated = InvalidSessionID, InvalidMethodCall = InvalidSessionID, UL_FAILURE = InvalidSessionID,
-        InvalidLogin = BadUserNameOrPassword, LOGIN_INVALID = BadUserNameOrPassword, LoginFailure = BadUserNameOrPassword,
-        unableToLogOn = BadUserNameOrPassword, invalidCredentials = BadUserNameOrPassword, AUTHENTICATION_ERROR = BadUserNameOrPassword,
-        PASSWORDEXPIRED = PasswordExpired, passwordExpired = PasswordExpired, passwordAboutToExpire = SuccessButPasswordAboutToExpire,
-        SERVERTIMEOUT = NetworkProblems, CantConnect = NetworkProblems,
         FAILURE = Failure, GeneralFailure = Failure, Unsuccessful = Failure,
-        UnknownError = SystemError, UNKNOWN_ERROR = SystemError, GeneralError = SystemError, UnhandledException = SystemError,
-        DATA_ACCESS_ERROR = SystemError, DATA_ACCESS_UNKNOWN_ERROR = SystemError,
-        DATA_ACCESS_VERSION_ERROR = IncompatibleVersion, SERVERNOTUPTODATE = IncompatibleVersion,
-        SERVICE_VERSION_IS_TOO_OLD = IncompatibleVersion, ServerIncompatibleWithClientExt = IncompatibleVersion,
-        QuoteServiceDLLMismatch = IncompatibleVersion,
         NO_ACCESS = AccessDenied, RDAMETHODNOTIMPLEMENTED = MethodNotImplemented, DATA_ACCESS_NOT_SUPPORTED = MethodNotImplemented,
-        Abort = Canceled, ThreadAbort = Canceled, DATA_ACCESS_THREADSTOPPED = Canceled,
-        QuoteAlreadyLocked = QuoteLocked, objectIsAlreadyLocked = QuoteLocked, NoData = DataNotFoundInDatabase,
-        NotImplemented = MethodNotImplemented, UnknownException = SystemError,
+        NotImplemented = MethodNotImplemented,
 		prc_NOCONTENT = 41,
 		prc_INVALID_VALUES_PASSED_TO_API = 42,
-		prc_SUCCESS = Success,
-		AOK = Success, INCOMPATIBLE_VERSION = IncompatibleVersion,
 		RecordsInDataSetAndAppended = 43,
 		NoMessageOfTheDay = 44,
 		EmailNotFound = 45,
-		Communications = NetworkProblems, WarnUserPasswordNearExpiration = SuccessButPasswordAboutToExpire,
-		DataOutOfDate = DataConcurrencyError, UpdateFailed = Failure, Updated = Success, DATA_SAVED = Success,
-		Successful = Success, RemoteServerError = ServerError, InvalidUser = UserNotFound,
-		NEW_MESSAGES = Success,
-		eSuccess = Success, eFailure = Failure, eProcessingFailure = 46, eVoiceAuthorizationError = 47, eTransactionNotFoundProcessRefund = 48,
+		UpdateFailed = Failure,
+		eFailure = Failure, eProcessingFailure = 46, eVoiceAuthorizationError = 47, eTransactionNotFoundProcessRefund = 48,
         QuoteNewerLineItemMastersMissing = 49, MissingLineItemMasterInfo = 50, BusinessLogicFailed = 51, SaveMergeRequiredReturnShortMessage = 52,
-        rdarcOK = Success, RDALastWriteForQuoteReturned = Success,
         rdarcFail = Failure,
-        rdarcCancel = Canceled,
         rdarcQuoteNewerLineItemMastersMissing = QuoteNewerLineItemMastersMissing,
         ERR_GENERAL = Failure,
-        ERR_CANCELED = Canceled,
         ERR_MISSING_LINEITEM_MASTER_INFO = MissingLineItemMasterInfo,
-        UserCanceled = Canceled,
-        DataMissing = DataNotFoundInDatabase,
-        ErrorInServerOperation = ServerError,
-		TransactionSucceeded = Success,
-		rcGood = Success,
-		ok = Success,
 		BadSessionTicket = 53,
 		Warning = 54,
 		NoPOGenerated = 55,
@@ -145,8 +113,6 @@ namespace WeltaRia.WebCommon
 		BadProgram = 57,
 		// Named by 009 (Form1.11, Form1.13).
 		Q_SAVE_OTHER_COMPUTER_STATUS = 58, CompanyBlockedForOrders = 59,
-	    // Members the business logic names (appended).
-	    SuccessNoErrors = Success,
 	    // Named by 118 (the load test wrapper): its own failures, before and at the server.
 	    InternalError = 60, InternalServerError = 61
 	}
@@ -164,8 +130,6 @@ namespace WeltaRia.WebCommon
         None,
         LeadTimeCodes,
         Unknown,
-        ConfiguratorLeadTimes = LeadTimeCodes,
-        LeadTime = LeadTimeCodes,
     }
 
     public enum LocalSyncType
@@ -265,11 +229,7 @@ namespace WeltaRia.WebCommon
         CrossUserMessages = 72057594037927936,
         // Named by 078 (MasterControl: the template tab waits on the global price changes).
         HandleGlobalPriceChanges = 144115188075855872,
-        ABTestDefinitions = ABTests, AccessorySetup = AccessoryManagement, CenterpointViews = CenterPointViews, ClientTaxCodes = ClientsTaxCodes, DiscountCodesForUser = DiscountCodes, FavoriteData = MyFavorites, HeldItem = HeldItemTypes, ImageOverlayData = ProductTreeNodeOverlayImages, LicensedApplications = Licenses, PricingProfiles = PricingProfile,
-        ProjectQuestionConfigurations = ProjectsQandAConfig, QuotePrintHeaders = UserQuotePrintHeaders, ShippingZones = ShippingZone, SyncClientDisclaimers = ClientDisclaimers, SyncClientNotes = ClientNotes, SyncCompanies = TwoStepCompany, SyncFavorites = MyFavorites, SyncFullDiscounts = Discounts, SyncInstallCats = InstallationCategories, SyncInstallers = Installers,
-        SyncPayTerms = PayTerms, SyncPriceBooks = PriceBooks, SyncPromotionClients = Promotions, SyncPromotionClientDiscountOverrides = PromotionsClientOverride, SyncRuleFilteringBrandCatalogVersions = BrandVersionFilterRule, SyncSalesReps = SalesRep, SyncTaxCodes = TaxCode2, SyncTemplates = Templates, SyncUsersToCompanies = UserToTwoStepCompany,
-        TaxCodes = TaxCode2, TwoStepCompanyAccess = UserToTwoStepCompany, WorkflowStatus = WorkflowStatuses,
-        LicenseIDs = Licenses, ShippingBranches = ShippingBranch, Favorites = MyFavorites, QuoteTemplates = Templates
+        SyncPromotionClientDiscountOverrides = PromotionsClientOverride,
     }
 
     [Flags]
@@ -318,7 +278,6 @@ namespace WeltaRia.WebCommon
         Projects,
         ROVendorQuotes,
         ChangeOrders,
-        Project = Projects,
         // Members the business logic names (appended).
         COPPED = 7,
         Exports = 8,
@@ -362,10 +321,9 @@ namespace WeltaRia.WebCommon
         /// The company's areas have different markup types.
         /// </summary>
         Different,
-        NOT_DEFINED = 6,
+        None = 6,
         NoMarkUp = 7,
-        None = NOT_DEFINED,
-        NoMarkup = NoMarkUp, NotSet = NOT_DEFINED,
+        NoMarkup = NoMarkUp, NotSet = None,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         ClientDefault = 8, Installation, SupplyOnly, TwoStepCompanyDefault, TwoStepCompanyMarginSpecific, TwoStepCompanyMarkupSpecific,
         // Named by 078 (CenterpointQuoteControls).
@@ -382,9 +340,6 @@ namespace WeltaRia.WebCommon
         DealerPrice,
         ListPrice,
         TwoStepPrice,
-        NA = NotSet,
-        SellPrice,
-        NOT_DEFINED = NotSet,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
         Fixed = 7,
         // Named by 161 (ClientInfo: a new company's markup price type).
@@ -431,8 +386,6 @@ namespace WeltaRia.WebCommon
         /// </summary>
         CustomOriginallySHA512,
         MD5_Cannonical_BOM_XML,
-        Default = UnitConfiguration,
-        QuoteHashCode = UnitConfiguration,
         // Members the business logic names (appended).
         MD5 = 8,
         Old = 9,
@@ -440,8 +393,6 @@ namespace WeltaRia.WebCommon
         MD5WithBargaining = 10,
         // Named by 021 (the custom line's hash).
         LineNumber = 11,
-        // Named by 091 (the XML EDI import) (appended).
-        ForUnitConfiguration = UnitConfiguration
     }
 
     public enum QuoteHashCodeTypeVersion
@@ -497,12 +448,8 @@ namespace WeltaRia.WebCommon
         WindowDimensionDisplayName,
         MullAnswers,
         MullValues,
-        // The names the line item options and the dealer integration give them (appended), and the requests of the
-        // dealer integration's own answers.
-        Undefined = None, TemplateDisplayName = Template, GrilleApplication = GrilleAppQnA, WindowQuestionsAndAnswers = WindowQnA,
-        WindowGroupingQuestionsAnddAnswers = WrappingQnA, WindowSetDimension = WindowSetDimensionBackendNames,
-        WindowDimension = WindowDimensionBackendNames, WindowSetDimensionOptions = WindowSetDimensionDisplayName,
-        WindowDimensionOptions = WindowDimensionDisplayName, MullAnswer = MullAnswers, MullValue = MullValues,
+        // The name the line item options give WrappingQnA (appended), and the requests of the dealer integration's
+        // own answers.
         MainProductAnswer = 11, MainProductPartNumber, PreentryCondition, QuestionAnswerCondition, QuestionBasicQuantity,
         QuestionMultipleChoice, QuestionMultipleChoiceMultipleAnswers, QuestionMultipleChoiceQuantity, QuestionShortAnswer,
         QuestionUserNumericQuantity

@@ -109,7 +109,7 @@ namespace WeltaRia.Tracking
         {
             // Clearing only resets the view. The stored search is kept, so a later Refresh repeats
             // it.
-            trackingDisplayControl1.ChangeControlView(DisplayOptions.Default);
+            trackingDisplayControl1.ChangeControlView(DisplayOptions.None);
         }
 
         /// <summary>

@@ -59,7 +59,7 @@ namespace WeltaRia.Tracking
 
             InitializeCustomEvents();
             // Starts with no view and a hidden path bar until a search is made.
-            ChangeControlView(DisplayOptions.NULL);
+            ChangeControlView(DisplayOptions.None);
 
             // Permissions are read once here. A change in user rights takes effect only when
             // Initialize runs again.
@@ -232,25 +232,25 @@ namespace WeltaRia.Tracking
             this.trackingDisplayShipmentControl1.Visible = false;
             switch (display)
             {
-                case DisplayOptions.NULL:
+                case DisplayOptions.None:
                     // With no view, the whole path bar is hidden. The label flags are not touched,
                     // because they are only applied while the strip is visible.
                     this.StatusStripVisibility(false, false, false, false, false, false, false);
                     break;
-                case DisplayOptions.SALESORDER:
+                case DisplayOptions.SalesOrder:
                     this.trackingDisplaySalesOrderControl1.Visible = true;
                     break;
-                case DisplayOptions.LINEITEM:
+                case DisplayOptions.LineItem:
                     this.trackingDisplayLineItemControl1.Visible = true;
                     break;
-                case DisplayOptions.WORKORDER:
+                case DisplayOptions.WorkOrder:
                     this.trackingDisplayWorkOrderControl1.Visible = true;
                     break;
                 case DisplayOptions.ORDERMANAGEDWORKORDER:
                     break;
-                case DisplayOptions.ASSEMBLY:
+                case DisplayOptions.Assembly:
                     break;
-                case DisplayOptions.SHIPMENT:
+                case DisplayOptions.Shipment:
                     this.trackingDisplayShipmentControl1.Visible = true;
                     break;
             }
@@ -293,7 +293,7 @@ namespace WeltaRia.Tracking
 
         private void SearchForSalesOrderNumBased(string searchString)
         {
-            this.ChangeControlView(DisplayOptions.SALESORDER);
+            this.ChangeControlView(DisplayOptions.SalesOrder);
             SalesOrder m_refSalesOrder = m_oDataAccess.GetSalesOrderNumBased(searchString);  //this will return back with a populated SalesOrderID
 
             this.trackingDisplaySalesOrderControl1.DisplaySalesOrder(m_refSalesOrder);
@@ -312,7 +312,7 @@ namespace WeltaRia.Tracking
                 this.toolStripStatusLabelSO.Text = "SO# " + searchString + " NOT FOUND";
                 this.StatusStripVisibility(true, this.m_bShipmentSearch, true, false, false, false, false);
                 this.toolStripStatusLabelSO.IsLink = false;
-                this.ChangeControlView(DisplayOptions.NULL);
+                this.ChangeControlView(DisplayOptions.None);
             }
         }
 
@@ -344,7 +344,7 @@ namespace WeltaRia.Tracking
         /// </summary>
         private void SearchForSalesOrderIDBased(Guid quoteID)
         {
-            this.ChangeControlView(DisplayOptions.SALESORDER);
+            this.ChangeControlView(DisplayOptions.SalesOrder);
             SalesOrder m_refSalesOrder = m_oDataAccess.GetSalesOrderIDBased(quoteID);  //this will return back with a populated SalesOrderID
             this.trackingDisplaySalesOrderControl1.DisplaySalesOrder(m_refSalesOrder);
             if (m_refSalesOrder is SalesOrder)
@@ -355,11 +355,11 @@ namespace WeltaRia.Tracking
                 this.toolStripStatusLabelSO.IsLink = true;
             }
             else
-                this.ChangeControlView(DisplayOptions.NULL);
+                this.ChangeControlView(DisplayOptions.None);
         }
         private void SearchForLineItemIDBased(Guid lineItemID)
         {
-            this.ChangeControlView(DisplayOptions.LINEITEM);
+            this.ChangeControlView(DisplayOptions.LineItem);
             LineItem refLineItem = m_oDataAccess.GetLineItemIDBased(lineItemID);
             this.trackingDisplayLineItemControl1.DisplayLineItem(refLineItem);
             if (refLineItem is LineItem)
@@ -371,7 +371,7 @@ namespace WeltaRia.Tracking
                 this.toolStripStatusLabelLI.IsLink = true;
             }
             else
-                this.ChangeControlView(DisplayOptions.NULL);
+                this.ChangeControlView(DisplayOptions.None);
         }
         private void SearchForWorkOrderNumBased(string searchString)
         {
@@ -379,7 +379,7 @@ namespace WeltaRia.Tracking
             // item number and searched at the line item level instead.
             if (searchString.IndexOf(" ") >= 0)
             {
-                this.ChangeControlView(DisplayOptions.WORKORDER);
+                this.ChangeControlView(DisplayOptions.WorkOrder);
                 WorkOrder workOrder = m_oDataAccess.GetWorkOrderNumBased(searchString);  //this will return back with a populated WorkOrderID
                 this.trackingDisplayWorkOrderControl1.DisplayWorkOrder(workOrder);
                 if (workOrder is WorkOrder)
@@ -399,7 +399,7 @@ namespace WeltaRia.Tracking
                     this.toolStripStatusLabelSO.Text = "WO# " + searchString + " NOT FOUND";
                     this.StatusStripVisibility(true, this.m_bShipmentSearch, true, false, false, false, false);
                     this.toolStripStatusLabelSO.IsLink = false;
-                    this.ChangeControlView(DisplayOptions.NULL);
+                    this.ChangeControlView(DisplayOptions.None);
                 }
 
             }
@@ -408,7 +408,7 @@ namespace WeltaRia.Tracking
 
                 //we will assume they entered a line item number without the 1of at the end..
                 searchString = searchString.Trim() + " 1of";
-                this.ChangeControlView(DisplayOptions.LINEITEM);
+                this.ChangeControlView(DisplayOptions.LineItem);
                 // The search text now carries the " 1of" suffix. For example, "1234-2 " is trimmed
                 // and becomes "1234-2 1of" before the lookup.
                 LineItem refLineItem = m_oDataAccess.GetLineItemNumBased(searchString);
@@ -428,13 +428,13 @@ namespace WeltaRia.Tracking
                     this.toolStripStatusLabelSO.Text = "WO# " + searchString + " NOT FOUND";
                     this.StatusStripVisibility(true, this.m_bShipmentSearch, true, false, false, false, false);
                     this.toolStripStatusLabelSO.IsLink = false;
-                    this.ChangeControlView(DisplayOptions.NULL);
+                    this.ChangeControlView(DisplayOptions.None);
                 }
             }
         }
         private void SearchForWorkOrderIDBased(int workOrderID)
         {
-            this.ChangeControlView(DisplayOptions.WORKORDER);
+            this.ChangeControlView(DisplayOptions.WorkOrder);
             WorkOrder workOrder = m_oDataAccess.GetWorkOrderIDBased(workOrderID);  //this will return back with a populated WorkOrderID
             this.trackingDisplayWorkOrderControl1.DisplayWorkOrder(workOrder);
             if (workOrder is WorkOrder)
@@ -448,7 +448,7 @@ namespace WeltaRia.Tracking
                 this.toolStripStatusLabelWO.IsLink = true;
             }
             else
-                this.ChangeControlView(DisplayOptions.NULL);
+                this.ChangeControlView(DisplayOptions.None);
         }
         private void SearchForShipmentNumBased(string searchString)
         {
@@ -460,7 +460,7 @@ namespace WeltaRia.Tracking
             {
                 ZALDETIA.CommonLibrary.Scheduling.Shipment LoadedShipment = m_oDataAccess.GetShipmentByShipmentNumber(result);
               
-                this.ChangeControlView(DisplayOptions.SHIPMENT);
+                this.ChangeControlView(DisplayOptions.Shipment);
 
                 this.trackingDisplayShipmentControl1.DisplayShipment(LoadedShipment);
                 // The number is kept so that clicking the shipment label reloads this same
@@ -470,7 +470,7 @@ namespace WeltaRia.Tracking
                 this.StatusStripVisibility(true, this.m_bShipmentSearch, false, false, false, false, false);
             }
             else
-                this.ChangeControlView(DisplayOptions.NULL);
+                this.ChangeControlView(DisplayOptions.None);
         }
 
         /// <summary>
@@ -492,26 +492,26 @@ namespace WeltaRia.Tracking
             this.Cursor = Cursors.WaitCursor;
             switch (display)
             {
-                case DisplayOptions.SALESORDER:
+                case DisplayOptions.SalesOrder:
                     // searchID must be a Guid string for the sales order and line item levels. A
                     // malformed value makes the Guid constructor throw FormatException.
                     this.SearchForSalesOrderIDBased(new Guid(searchID));
                     break;
-                case DisplayOptions.LINEITEM:
+                case DisplayOptions.LineItem:
                     this.SearchForLineItemIDBased(new Guid(searchID));
                     break;
-                case DisplayOptions.WORKORDER:
+                case DisplayOptions.WorkOrder:
                     // At the work order level, searchID must be a number in int range, or
                     // Convert.ToInt32 throws.
                     this.SearchForWorkOrderIDBased(Convert.ToInt32(searchID));
                     break;
                 case DisplayOptions.ORDERMANAGEDWORKORDER:
                     break;
-                case DisplayOptions.ASSEMBLY:
+                case DisplayOptions.Assembly:
                     break;
                 // Shipment and any other unlisted level clear the display instead of navigating.
                 default:
-                    this.ChangeControlView(DisplayOptions.NULL);
+                    this.ChangeControlView(DisplayOptions.None);
                     break;
             }
             this.Cursor = Cursors.Default;

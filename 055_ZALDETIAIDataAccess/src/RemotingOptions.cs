@@ -96,14 +96,8 @@ namespace ZALDETIA.IDataAccess
         /// Item is locked for order processing.
         /// </summary>
         LockedForOrderProcessing,
-        // other names of the same reasons, as the data access and the client name them
-        LockedByUser = LockedByCurrentUser,
-        LockedByOtherUser = LockedByAnotherUser,
-        LockByOrderProcess = LockedForOrderProcessing,
-        QuoteNotFound = NotFound,
         // the quote service's lock states
         Active = LockedForOrderProcessing + 1,
-        NoLock = NotLocked,
         Customer = Active + 1,
         Cognitive,
         InPlace,
@@ -115,21 +109,15 @@ namespace ZALDETIA.IDataAccess
         LockedFailed = 15,
         NoReasonGiven = 16,
         Success = 17,
-        ItemLockedByGivenUser = LockedByCurrentUser,
-        ItemUnlocked = NotLocked,
-        Unlocked = NotLocked,
-        LockedByOrderProcessing = LockedForOrderProcessing,
-        LockedByOther = LockedByAnotherUser,
         NotSpecified = NoReasonGiven,
         LockedInDatabaseAndForProcessing = 18,
         Locked = 19,
         UploadInProgress = 20,
         PermissionDenied = 21,
         // Named by 009 (the quote lock checks of FormLISelect and FormSpecialOrderList).
-        LockedByThisUser = LockedByCurrentUser, LOCKED_BY_SAME_USER = LockedByCurrentUser, LOCKED_BY_OTHER_USER = LockedByAnotherUser,
-        StagedForProcess = LockedForProcessing, LOCKED_IN_PROCESS = LockedForProcessing, LOCKED_BY_3PP = 22, LOCKED_UPDATE_PENDING = 23,
+        LOCKED_BY_3PP = 22, LOCKED_UPDATE_PENDING = 23,
         // Named by 009 (Form1).
-        UnLocked = Unlocked, CheckedOutByMe = 24, GeneralLockFailed, ProcessingControl, ProcessingControlEngineering, ReadOnly, UserOpened,
+        CheckedOutByMe = 24, GeneralLockFailed, ProcessingControl, ProcessingControlEngineering, ReadOnly, UserOpened,
         // appended for 078 MasterControlQoute (h078b)
         New = 30,
         // appended for 078 MasterControlQoute (h078b)

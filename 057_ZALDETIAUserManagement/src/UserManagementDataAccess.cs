@@ -142,7 +142,7 @@ namespace ZALDETIA.UserManagement
         public ReturnCodes UpdateUserRemotingOptions(System.Guid UserID, int RemoteServerID)
         {
             // Application Remoting is deprecated
-            return ReturnCodes.UnknownException;
+            return ReturnCodes.SystemError;
         }
 
         public ClientDataList GetClientInfo(System.Guid ClientID)
@@ -2045,7 +2045,7 @@ namespace ZALDETIA.UserManagement
         public int AddPricingProfile(ZALDETIA.CommonLibrary.Preferences.PricingProfile pricingProfile)
         {
             int AddedProfileID = 0;
-            ReturnCodes returnCode = ReturnCodes.UnknownException;
+            ReturnCodes returnCode = ReturnCodes.SystemError;
             UserManagementServices userManagementService;
             int? serviceVersion;
             string output = string.Empty;
@@ -2079,7 +2079,7 @@ namespace ZALDETIA.UserManagement
         public bool UpdatePricingProfile(ZALDETIA.CommonLibrary.Preferences.PricingProfile pricingProfile)
         {
             bool UpdateResult = false;
-            ReturnCodes returnCode = ReturnCodes.UnknownException;
+            ReturnCodes returnCode = ReturnCodes.SystemError;
             UserManagementServices userManagementService;
             int? serviceVersion;
             var output = string.Empty;
@@ -2111,7 +2111,7 @@ namespace ZALDETIA.UserManagement
         public bool DeletePricingProfile(int ProfileID)
         {
             bool DeleteResult = false;
-            ReturnCodes returnCode = ReturnCodes.UnknownException;
+            ReturnCodes returnCode = ReturnCodes.SystemError;
             UserManagementServices userManagementService;
             int? serviceVersion;
             var output = string.Empty;
@@ -2142,7 +2142,7 @@ namespace ZALDETIA.UserManagement
 
         public ZALDETIA.CommonLibrary.Preferences.PricingProfiles GetUserPricingProfiles(Guid userID, bool activeOnly)
         {
-            ReturnCodes returnCode = ReturnCodes.UnknownException;
+            ReturnCodes returnCode = ReturnCodes.SystemError;
             UserManagementServices userManagementService;
             int? serviceVersion;
             var output = string.Empty;
@@ -2175,7 +2175,7 @@ namespace ZALDETIA.UserManagement
 
         public ZALDETIA.CommonLibrary.Preferences.PricingProfile GetPricingProfile(int ProfileID)
         {
-            ReturnCodes returnCode = ReturnCodes.UnknownException;
+            ReturnCodes returnCode = ReturnCodes.SystemError;
             UserManagementServices userManagementService;
             int? serviceVersion;
             var output = string.Empty;
@@ -2207,7 +2207,7 @@ namespace ZALDETIA.UserManagement
 
         public bool SaveUserTwoStepCompany(Guid userId, Guid twoStepCompanyId, bool setDefault)
         {
-            ReturnCodes returnCode = ReturnCodes.UnknownException;
+            ReturnCodes returnCode = ReturnCodes.SystemError;
             UserManagementServices userManagementService;
             int? serviceVersion;
 
@@ -2237,7 +2237,7 @@ namespace ZALDETIA.UserManagement
         public Guid GetDefaultTwoStepCompanyID(Guid userId, Guid clientId)
         {
             Guid defaultCompanyId = Guid.Empty;
-            ReturnCodes returnCode = ReturnCodes.UnknownException;
+            ReturnCodes returnCode = ReturnCodes.SystemError;
             UserManagementServices userManagementService;
             int? serviceVersion;
 
@@ -2266,7 +2266,7 @@ namespace ZALDETIA.UserManagement
         public bool UserEmailAddressIsUnique(Guid userId, string userEmail)
         {
             bool isUnique = false;
-            ReturnCodes returnCode = ReturnCodes.UnknownException;
+            ReturnCodes returnCode = ReturnCodes.SystemError;
             UserManagementServices userManagementService;
             int? serviceVersion;
 
@@ -2293,7 +2293,7 @@ namespace ZALDETIA.UserManagement
         public bool UserIntegrationIdIsUnique(Guid userId, string userIntegrationId)
         {
             bool isUnique = false;
-            ReturnCodes returnCode = ReturnCodes.UnknownException;
+            ReturnCodes returnCode = ReturnCodes.SystemError;
             UserManagementServices userManagementService;
             int? serviceVersion;
 
@@ -2321,7 +2321,7 @@ namespace ZALDETIA.UserManagement
         {
             UserToTwoStepCompanyList list = new UserToTwoStepCompanyList();
             string output = string.Empty;
-            ReturnCodes returnCode = ReturnCodes.UnknownException;
+            ReturnCodes returnCode = ReturnCodes.SystemError;
             UserManagementServices userManagementService;
             int? serviceVersion;
 
@@ -2352,7 +2352,7 @@ namespace ZALDETIA.UserManagement
         public bool RemoveTwoStepCompanyForUser(Guid userId, Guid twoStepCompanyId)
         {
             bool succeeded = false;
-            ReturnCodes returnCode = ReturnCodes.UnknownException;
+            ReturnCodes returnCode = ReturnCodes.SystemError;
             UserManagementServices userManagementService;
             int? serviceVersion;
 
@@ -2384,7 +2384,7 @@ namespace ZALDETIA.UserManagement
             LockedByUserName = String.Empty;
             LockedTime = DateTime.MinValue;
 
-            ReturnCodes returnCode = ReturnCodes.UnknownException;
+            ReturnCodes returnCode = ReturnCodes.SystemError;
             UserManagementServices userManagementService;
             int? serviceVersion;
 
@@ -2413,7 +2413,7 @@ namespace ZALDETIA.UserManagement
         {
             bool bRetVal = false;
 
-            ReturnCodes returnCode = ReturnCodes.UnknownException;
+            ReturnCodes returnCode = ReturnCodes.SystemError;
             UserManagementServices userManagementService;
             int? serviceVersion;
 
@@ -2440,7 +2440,7 @@ namespace ZALDETIA.UserManagement
         {
             bool bRetVal = false;
 
-            ReturnCodes returnCode = ReturnCodes.UnknownException;
+            ReturnCodes returnCode = ReturnCodes.SystemError;
             UserManagementServices userManagementService;
             int? serviceVersion;
 

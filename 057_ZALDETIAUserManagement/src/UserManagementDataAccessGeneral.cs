@@ -1065,7 +1065,7 @@ namespace ZALDETIA.UserManagement
 						try
 						{
 							// The ERP sync and brand links run after the insert. A concurrency
-							// error returns DataOutOfDate instead of Success.
+							// error returns DataConcurrencyError instead of Success.
 							adapter.Update(dataTable, "Users");
 							if (m_oAppConfig.DataSyncConfiguration.SyncUserMasterDataToERP)
 							{
@@ -1076,7 +1076,7 @@ namespace ZALDETIA.UserManagement
 						}
 						catch (DBConcurrencyException)
 						{
-							return ReturnCodes.DataOutOfDate;
+							return ReturnCodes.DataConcurrencyError;
 						}
 					}
 
@@ -1146,13 +1146,13 @@ namespace ZALDETIA.UserManagement
 
 					try
 					{
-						// A DBConcurrencyException returns DataOutOfDate from inside the lambda
+						// A DBConcurrencyException returns DataConcurrencyError from inside the lambda
 						// instead of throwing.
 						adapter1.Update(dataTable1, "UsersToClients");
 					}
 					catch (DBConcurrencyException)
 					{
-						return ReturnCodes.DataOutOfDate;
+						return ReturnCodes.DataConcurrencyError;
 					}
 				}
 
@@ -1177,7 +1177,7 @@ namespace ZALDETIA.UserManagement
 					}
 					catch (DBConcurrencyException)
 					{
-						return ReturnCodes.DataOutOfDate;
+						return ReturnCodes.DataConcurrencyError;
 					}
 				}
 
@@ -1217,7 +1217,7 @@ namespace ZALDETIA.UserManagement
 					}
 					catch (DBConcurrencyException)
 					{
-						return ReturnCodes.DataOutOfDate;
+						return ReturnCodes.DataConcurrencyError;
 					}
 				}
 
@@ -1251,7 +1251,7 @@ namespace ZALDETIA.UserManagement
 					}
 					catch (DBConcurrencyException)
 					{
-						return ReturnCodes.DataOutOfDate;
+						return ReturnCodes.DataConcurrencyError;
 					}
 				}
 
@@ -1535,7 +1535,7 @@ namespace ZALDETIA.UserManagement
 					}
 					catch (DBConcurrencyException)
 					{
-						return ReturnCodes.DataOutOfDate;
+						return ReturnCodes.DataConcurrencyError;
 					}
 				}
 				#endregion
@@ -1634,7 +1634,7 @@ namespace ZALDETIA.UserManagement
 						}
 						catch (DBConcurrencyException)
 						{
-							return ReturnCodes.DataOutOfDate;
+							return ReturnCodes.DataConcurrencyError;
 						}
 					}
 				}

@@ -151,7 +151,7 @@ namespace ZALDETIA.UserManagement
         /// Interface method to update a particular user
         /// </summary>
         /// <param name="user">Updated user information</param>
-        /// <returns>Status represented by Updated/Green to reject, yellow represents email id problem, others are generic</returns>
+        /// <returns>Status represented by Success/Green to reject, yellow represents email id problem, others are generic</returns>
         public ReturnCodes UpdateUser(UserDataMgt user)
         {
             UserManagementDataAccessGeneral Query = new
@@ -165,7 +165,7 @@ namespace ZALDETIA.UserManagement
         /// </summary>
         /// <param name="user">Updated user information</param>
         /// <param name="oldInfoUser">Old user information</param>
-        /// <returns>Status represented by Updated/Green to reject, yellow represents email id problem, others are generic</returns>
+        /// <returns>Status represented by Success/Green to reject, yellow represents email id problem, others are generic</returns>
         public ReturnCodes UpdateUser(UserDataMgt user, UserDataMgt oldInfoUser, UserClientDataList ClientList)
         {
             UserManagementDataAccessGeneral Connection = new
@@ -173,7 +173,7 @@ namespace ZALDETIA.UserManagement
 
             ReturnCodes result = Connection.UpdateUser(user);
 
-            if (result == ReturnCodes.Updated)
+            if (result == ReturnCodes.Success)
             {
                 if (user.Manufacturer && !user.ManufacturerRestrictedClients)  // An Unrestricted Manufacturer can have no linked Clients, so delete them all.
                 {
@@ -209,7 +209,7 @@ namespace ZALDETIA.UserManagement
 
         public ReturnCodes UpdateUserCacheOptions(Guid UserID, Guid MachineID, DataCacheOptions CacheOptions)
         {
-            ReturnCodes result = ReturnCodes.Updated;
+            ReturnCodes result = ReturnCodes.Success;
 
             if (CacheOptions == null)
             {

@@ -93,7 +93,7 @@ namespace ZALDETIA.QuoteManagement
 
             // The booking step runs only when the first step returned OK. Any other code,
             // including the missing line item masters code, goes to the error branch below.
-            if (dah_oRDARC == ReturnCodes.rdarcOK)
+            if (dah_oRDARC == ReturnCodes.Success)
             {
                 // Start Booking
                 dah_sXMLMessage = "";
@@ -117,7 +117,7 @@ namespace ZALDETIA.QuoteManagement
                 string sXMLMessage = dah_sXMLMessage;
 
                 //see if booking succeeded or cancel was clicked.
-                if (oRDARC == ReturnCodes.rdarcOK && rc != DialogResult.Cancel)
+                if (oRDARC == ReturnCodes.Success && rc != DialogResult.Cancel)
                 {
                     //book was successful so parse request server results and update version and timestamp
                     Messages oMessages = new Messages(m_oAppObject.LocalDataAccess, m_oAppObject.ThreadDataAccess, oQuote, m_oAppObject.AppConfig, m_oAppObject.User);
@@ -171,7 +171,7 @@ namespace ZALDETIA.QuoteManagement
                 {
                     // A cancel from either the server code or the dialog ends quietly without
                     // showing an error.
-                    if (oRDARC == ReturnCodes.rdarcCancel || rc == DialogResult.Cancel)
+                    if (oRDARC == ReturnCodes.Canceled || rc == DialogResult.Cancel)
                     {
                         bRetValue = false;
                     }
@@ -313,7 +313,7 @@ namespace ZALDETIA.QuoteManagement
                     DateTime ServerQuoteTimeStamp = DateTime.MinValue;
 
                     ReturnCodes rc = m_oAppObject.RemoteDataAccess.GetQuoteLastUpdated(m_oQuote.QuotationID, ref ServerQuoteTimeStamp);
-                    if (rc == ReturnCodes.rdarcOK)
+                    if (rc == ReturnCodes.Success)
                     {
                         // When the server copy is newer, the check is skipped and an empty hash
                         // list is sent with an OK code.
@@ -343,7 +343,7 @@ namespace ZALDETIA.QuoteManagement
 
                             //get whether any line masters have been purged off server.
                             rc = m_oAppObject.RemoteDataAccess.ValidLineItemMasterIDS(m_oQuote.QuotationID, alLineItemMasters, out bLineItemMastersExisted);
-                            if (rc == ReturnCodes.rdarcOK)
+                            if (rc == ReturnCodes.Success)
                             {
                                 if (bLineItemMastersExisted)
                                 {

@@ -165,7 +165,7 @@ namespace ZALDETIA.QuoteManagement
 
 				// Certification runs only when the first step returned OK. Otherwise the text that
 				// step set is shown.
-				if (dah_oRDARC == ReturnCodes.rdarcOK)
+				if (dah_oRDARC == ReturnCodes.Success)
 				{
 					// Start Certification
 					dah_sXMLMessage = "";
@@ -186,7 +186,7 @@ namespace ZALDETIA.QuoteManagement
 					string sXMLMessage = dah_sXMLMessage;
 
 					//see if certification succeeded or cancel was clicked.
-					if (oRDARC == ReturnCodes.rdarcOK && rc != DialogResult.Cancel)
+					if (oRDARC == ReturnCodes.Success && rc != DialogResult.Cancel)
 					{
 						//Certification was successful so parse request server results and update version and timestamp
 						Messages oMessages = new Messages(m_oAppObject.LocalDataAccess, m_oAppObject.ThreadDataAccess, oQuote, m_oAppObject.AppConfig, m_oAppObject.User);
@@ -233,7 +233,7 @@ namespace ZALDETIA.QuoteManagement
 					else
 					{
 					    // A cancel from either source ends quietly.
-					    if (oRDARC == ReturnCodes.rdarcCancel || rc == DialogResult.Cancel)
+					    if (oRDARC == ReturnCodes.Canceled || rc == DialogResult.Cancel)
 							{
 							bRetValue = false;
 							}
@@ -306,7 +306,7 @@ namespace ZALDETIA.QuoteManagement
                     DateTime ServerQuoteTimeStamp = DateTime.MinValue;
 
                     ReturnCodes rc = m_oAppObject.RemoteDataAccess.GetQuoteLastUpdated(m_oQuote.QuotationID, ref ServerQuoteTimeStamp);
-                    if (rc == ReturnCodes.rdarcOK)
+                    if (rc == ReturnCodes.Success)
                     {
                         // A newer server copy skips the existence check and sends an empty hash
                         // list with OK.
@@ -334,7 +334,7 @@ namespace ZALDETIA.QuoteManagement
 
                             //get whether any line masters have been purged off server.
                             rc = m_oAppObject.RemoteDataAccess.ValidLineItemMasterIDS(m_oQuote.QuotationID, alLineItemMasters, out bLineItemMastersExisted);
-                            if (rc == ReturnCodes.rdarcOK)
+                            if (rc == ReturnCodes.Success)
                             {
                                 if (bLineItemMastersExisted)
                                 {

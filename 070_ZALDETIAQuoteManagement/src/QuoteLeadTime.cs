@@ -151,7 +151,7 @@ namespace ZALDETIA.QuoteManagement
 
                 // ERR_MISSING_LINEITEM_MASTER_INFO and other failures from the first step end here
                 // with the message left in dah_sXMLMessage.
-                if (this.dah_oRDARC == ReturnCodes.SUCCESS)
+                if (this.dah_oRDARC == ReturnCodes.Success)
                 {
                     //If we are an end user.
                     //Now will get the hash codes
@@ -190,11 +190,11 @@ namespace ZALDETIA.QuoteManagement
                     string xmlMessage = this.dah_sXMLMessage;
 
                     //Process the return codes
-                    if (oRDARC == ReturnCodes.SUCCESS)
+                    if (oRDARC == ReturnCodes.Success)
                     {
                         //Display and possibly save down the message
                         string sMessage = Messages.ProcessMessageDisplay(xmlMessage);
-                        // An empty display text after SUCCESS is treated as an error, not as a
+                        // An empty display text after Success is treated as an error, not as a
                         // lead time.
                         if (sMessage != null && sMessage.Length > 0)
                         {
@@ -219,7 +219,7 @@ namespace ZALDETIA.QuoteManagement
                             ZALDETIABox.Show(sDefaultError, oQuote.QuotationName);
                         }
                     }
-                    else if (oRDARC == ReturnCodes.ERR_CANCELED || result == DialogResult.Cancel)
+                    else if (oRDARC == ReturnCodes.Canceled || result == DialogResult.Cancel)
                     {
                         retVal = false;
                     }
@@ -308,10 +308,10 @@ namespace ZALDETIA.QuoteManagement
 
                     DateTime oServerLastUpdatedTimeStamp = DateTime.MinValue;
                     ReturnCodes retLastUpdatedRC = m_oAppObject.RemoteDataAccess.GetQuoteLastUpdated(m_oQuote.QuotationID, ref oServerLastUpdatedTimeStamp);
-                    if (retLastUpdatedRC == ReturnCodes.SUCCESS)
+                    if (retLastUpdatedRC == ReturnCodes.Success)
                     {
                         // If the server copy is newer than the local one, an empty checksum list
-                        // is sent with SUCCESS instead of fetching checksums.
+                        // is sent with Success instead of fetching checksums.
                         if (oServerLastUpdatedTimeStamp > m_oAppObject.LocalDataAccess.GetLastUpdateTime(m_oQuote.QuotationID))
                         {
                             //Quote is potentially out of date
@@ -346,7 +346,7 @@ namespace ZALDETIA.QuoteManagement
                             // oNeedsDownload stays false if the server does not set it, which ends
                             // in the missing-line-item error below.
                             retLastUpdatedRC = m_oAppObject.RemoteDataAccess.ValidLineItemMasterIDS(m_oQuote.QuotationID, ids, out oNeedsDownload);
-                            if (retLastUpdatedRC == ReturnCodes.SUCCESS)
+                            if (retLastUpdatedRC == ReturnCodes.Success)
                             {
                                 if (oNeedsDownload)
                                 {

@@ -298,7 +298,7 @@ namespace ZALDETIA.QuoteManagement
 						//Free up resources.
 						messageObj.Dispose();
 					}
-					else if (oOrderResult == ReturnCodes.UserCanceled || oDR == DialogResult.Cancel)
+					else if (oOrderResult == ReturnCodes.Canceled || oDR == DialogResult.Cancel)
 					{
 						blnSucceeded = false;
 					}
@@ -460,7 +460,7 @@ namespace ZALDETIA.QuoteManagement
 								}
 								else
 								{
-									dah_oRDARC = ReturnCodes.DataMissing;
+									dah_oRDARC = ReturnCodes.DataNotFoundInDatabase;
 									dah_sXMLMessage = "This quote is missing line item information.  " +
 										"Please re-import the quote by right-clicking on it in the project tree and choosing Download From Server -> Force Download of All Lines";
 								}

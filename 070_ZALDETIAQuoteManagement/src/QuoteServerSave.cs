@@ -136,7 +136,7 @@ namespace ZALDETIA.QuoteManagement
             }
             catch (System.Exception e)
             {
-                dah_oRDARC = ReturnCodes.ErrorInServerOperation;
+                dah_oRDARC = ReturnCodes.ServerError;
 
                 // A server message that arrived before the exception is kept. Otherwise one is
                 // built in the message XML format, so DoServerSave can pass it through
@@ -206,7 +206,7 @@ namespace ZALDETIA.QuoteManagement
                 string qNum = oQuote.QuotationID.ToString();
                 dah_sXMLMessage = "";
                 //decalre return value
-                dah_oRDARC = ReturnCodes.ErrorInServerOperation;
+                dah_oRDARC = ReturnCodes.ServerError;
                 // The worker's catch block reads this when it builds an error message.
                 dah_gQuoteID = oQuote.QuotationID;
                 dah_QuoteLastUpdated = oQuote.LastServerUpdate;
@@ -413,7 +413,7 @@ namespace ZALDETIA.QuoteManagement
             {
                 // Exceptions are swallowed. The error text then comes from whatever SaveQuote left
                 // in XmlString, or falls back to the general network error.
-                oRDARC = ReturnCodes.ErrorInServerOperation;
+                oRDARC = ReturnCodes.ServerError;
             }
             finally
             {
@@ -651,7 +651,7 @@ namespace ZALDETIA.QuoteManagement
             }
             catch (System.Exception e)
             {
-                dah_oRDARC = ReturnCodes.ErrorInServerOperation;
+                dah_oRDARC = ReturnCodes.ServerError;
 
                 // Keeps a message set earlier in this method, such as the missing-line-items text,
                 // when a later step throws.

@@ -44,9 +44,9 @@ namespace ZALDETIA.RemoteDataAccess
 			{
 				ReturnCodes ReturnCode;
 				ReturnCode = UpdateDealerIntegrationStatusP(quoteID , status , integrationDate , clientFormat);
-				// InvalidLogin means the session has lapsed. Log in again and retry exactly once.
-				// If the login fails, its code is returned instead of the original InvalidLogin.
-				if(ReturnCode==ReturnCodes.InvalidLogin)
+				// BadUserNameOrPassword means the session has lapsed. Log in again and retry exactly once.
+				// If the login fails, its code is returned instead of the original BadUserNameOrPassword.
+				if(ReturnCode==ReturnCodes.BadUserNameOrPassword)
 				{
 					ReturnCode = LoginUser();
 					if(ReturnCode==ReturnCodes.Success)
@@ -122,7 +122,7 @@ namespace ZALDETIA.RemoteDataAccess
 			lock(this)
 			{
 				ReturnCodes retVal = GetMessage(gMessageID , ref Message);
-				if(retVal == ReturnCodes.InvalidLogin)
+				if(retVal == ReturnCodes.BadUserNameOrPassword)
 				{
 					retVal = LoginUser();
 					if(retVal == ReturnCodes.Success)
@@ -144,7 +144,7 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 ReturnCodes retVal = GetReports(ref ReportsXML);
-                if (retVal == ReturnCodes.InvalidLogin)
+                if (retVal == ReturnCodes.BadUserNameOrPassword)
                 {
                     retVal = LoginUser();
                     if (retVal == ReturnCodes.Success)
@@ -169,7 +169,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // both attempts fail, it holds whatever the last attempt left.
                 reportAssociations = null;
                 ReturnCodes retVal = GetClientsToReportsAssociationSetting(out reportAssociations);
-                if (retVal == ReturnCodes.InvalidLogin)
+                if (retVal == ReturnCodes.BadUserNameOrPassword)
                 {
                     retVal = LoginUser();
                     if (retVal == ReturnCodes.Success)
@@ -193,7 +193,7 @@ namespace ZALDETIA.RemoteDataAccess
 			lock(this)
 			{
 				ReturnCodes retVal = AuthenticateMachineID(machineIDFromClient , machineName, mdbPathHash, out machineIDServerStored, callback);
-				if(retVal==ReturnCodes.InvalidLogin)
+				if(retVal==ReturnCodes.BadUserNameOrPassword)
 				{
 					retVal=LoginUser();
 					if(retVal==ReturnCodes.Success)
@@ -216,7 +216,7 @@ namespace ZALDETIA.RemoteDataAccess
 			lock(this)
 			{
                 ReturnCodes retVal = GetClientsToReports(ref ReportsXML,ClientID);
-				if(retVal==ReturnCodes.InvalidLogin)
+				if(retVal==ReturnCodes.BadUserNameOrPassword)
 				{
 					retVal=LoginUser();
 					if(retVal==ReturnCodes.Success)
@@ -238,7 +238,7 @@ namespace ZALDETIA.RemoteDataAccess
 			lock(this)
 			{
 				ReturnCodes retVal = CheckServerUnitDrawingHashCodes(ref alList, MachineID, UserID);
-				if(retVal==ReturnCodes.InvalidLogin)
+				if(retVal==ReturnCodes.BadUserNameOrPassword)
 				{
 					retVal = LoginUser();
 					if(retVal==ReturnCodes.Success)
@@ -260,7 +260,7 @@ namespace ZALDETIA.RemoteDataAccess
 			lock(this)
 			{
 				ReturnCodes retVal = CheckServerUnitConfigHashCodes(ref alList, MachineID, UserID);
-				if(retVal==ReturnCodes.InvalidLogin)
+				if(retVal==ReturnCodes.BadUserNameOrPassword)
 				{
 					retVal = LoginUser();
 					if(retVal==ReturnCodes.Success)
@@ -282,7 +282,7 @@ namespace ZALDETIA.RemoteDataAccess
 			lock(this)
 			{
 				ReturnCodes retVal = GetHashCodesForLineItemMasters(ref alLines , MachineID , UserID , QuoteID);
-				if(retVal==ReturnCodes.InvalidLogin)
+				if(retVal==ReturnCodes.BadUserNameOrPassword)
 				{
 					retVal = LoginUser();
 					if(retVal == ReturnCodes.Success)
@@ -308,7 +308,7 @@ namespace ZALDETIA.RemoteDataAccess
 			lock(this)
 			{
 				ReturnCodes retVal = GetUserMinMaxMarkups(UserID, ref MinMarkupPct, ref MaxMarkupPct, ref MinMarkupAmt, ref MaxMarkupAmt);
-				if(retVal==ReturnCodes.InvalidLogin)
+				if(retVal==ReturnCodes.BadUserNameOrPassword)
 				{
 					retVal = LoginUser();
 					if(retVal==ReturnCodes.Success)
@@ -332,7 +332,7 @@ namespace ZALDETIA.RemoteDataAccess
 			lock(this)
 			{
 				ReturnCodes retVal = GetAllMessages(gMachineID, gUserID, ref alList);
-				if(retVal==ReturnCodes.InvalidLogin)
+				if(retVal==ReturnCodes.BadUserNameOrPassword)
 				{
 					retVal = LoginUser();
 					if(retVal==ReturnCodes.Success)
@@ -366,7 +366,7 @@ namespace ZALDETIA.RemoteDataAccess
 				try
 				{
 					retVal = Order(oQuote, ref order,  alHashCodes, UserID, UpdateQuoteStatus);
-					if(retVal==ReturnCodes.InvalidLogin)
+					if(retVal==ReturnCodes.BadUserNameOrPassword)
 					{
 						retVal = LoginUser();
 						if(retVal == ReturnCodes.Success)
@@ -377,14 +377,14 @@ namespace ZALDETIA.RemoteDataAccess
 				}
 				catch(System.Threading.ThreadAbortException)
 				{
-					retVal = ReturnCodes.Abort;
+					retVal = ReturnCodes.Canceled;
 				}
 				catch(Exception ex)
 				{
 					// On any other exception the error text replaces the order string, so callers
 					// must check the return code before treating order as a serialization.
 					order=CreateErrorMessage(ex,oQuote.QuotationID); 
-					retVal=ReturnCodes.UnhandledException;
+					retVal=ReturnCodes.SystemError;
 				}
 				return retVal;
 			}
@@ -405,7 +405,7 @@ namespace ZALDETIA.RemoteDataAccess
 				try
 				{
 					retVal = Booking(oQuote, ref booking, alHashCodes, UpdateQuoteStatus);
-					if(retVal==ReturnCodes.InvalidLogin)
+					if(retVal==ReturnCodes.BadUserNameOrPassword)
 					{
 						retVal = LoginUser();
 						if(retVal == ReturnCodes.Success)
@@ -416,14 +416,14 @@ namespace ZALDETIA.RemoteDataAccess
 				}
 				catch(System.Threading.ThreadAbortException)
 				{
-					retVal = ReturnCodes.Abort;
+					retVal = ReturnCodes.Canceled;
 				}
 				catch(Exception ex)
 				{
 					// As in DoOrder, the booking string carries the error text when
-					// UnhandledException is returned.
+					// SystemError is returned.
 					booking=CreateErrorMessage(ex,oQuote.QuotationID); 
-					retVal=ReturnCodes.UnhandledException;
+					retVal=ReturnCodes.SystemError;
 				}
 				return retVal;
 			}
@@ -445,7 +445,7 @@ namespace ZALDETIA.RemoteDataAccess
 				try
 				{
 					retVal = Certify(oQuote, ref certify, alHashCodes, UpdateQuoteStatus);
-					if(retVal==ReturnCodes.InvalidLogin)
+					if(retVal==ReturnCodes.BadUserNameOrPassword)
 					{
 						retVal = LoginUser();
 						if(retVal == ReturnCodes.Success)
@@ -456,14 +456,14 @@ namespace ZALDETIA.RemoteDataAccess
 				}
 				catch(System.Threading.ThreadAbortException)
 				{
-					retVal = ReturnCodes.Abort;
+					retVal = ReturnCodes.Canceled;
 				}
 				catch(Exception ex)
 				{
 					// As in DoOrder, the certify string carries the error text when
-					// UnhandledException is returned.
+					// SystemError is returned.
 					certify=CreateErrorMessage(ex,oQuote.QuotationID); 
-					retVal=ReturnCodes.UnhandledException;
+					retVal=ReturnCodes.SystemError;
 				}
 				return retVal;
 			}
@@ -484,7 +484,7 @@ namespace ZALDETIA.RemoteDataAccess
 				try
 				{
 					retVal = LeadTime(oQuote, ref leadtime, alHashCodes);
-					if(retVal==ReturnCodes.InvalidLogin)
+					if(retVal==ReturnCodes.BadUserNameOrPassword)
 					{
 						retVal = LoginUser();
 						if(retVal == ReturnCodes.Success)
@@ -495,11 +495,11 @@ namespace ZALDETIA.RemoteDataAccess
 				}
 				catch(System.Threading.ThreadAbortException)
 				{
-					retVal = ReturnCodes.Abort;
+					retVal = ReturnCodes.Canceled;
 				}
 				catch
 				{
-					retVal=ReturnCodes.UnhandledException;
+					retVal=ReturnCodes.SystemError;
 				}
 				return retVal;
 			}
@@ -521,7 +521,7 @@ namespace ZALDETIA.RemoteDataAccess
 			lock(this)
 			{
 				ReturnCodes retVal = ClientQuotes(alClients, QuoteNumber, UserID, MachineID, ref alQuotes, AllQuotes);
-				if(retVal==ReturnCodes.InvalidLogin)
+				if(retVal==ReturnCodes.BadUserNameOrPassword)
 				{
 					retVal = LoginUser();
 					if(retVal==ReturnCodes.Success)
@@ -545,7 +545,7 @@ namespace ZALDETIA.RemoteDataAccess
 			lock(this)
 			{
 				ReturnCodes retVal = ImportQuote(QuoteID ,  UserID, MachineID);
-				if(retVal==ReturnCodes.InvalidLogin)
+				if(retVal==ReturnCodes.BadUserNameOrPassword)
 				{
 					retVal = LoginUser();
 					if(retVal==ReturnCodes.Success)
@@ -567,7 +567,7 @@ namespace ZALDETIA.RemoteDataAccess
 		{
 			// This method runs without lock(this), unlike the wrappers above.
 			ReturnCodes retVal = FillMessageOfTheDayToApplicationsP(ref oMOTD);
-			if(retVal==ReturnCodes.InvalidLogin)
+			if(retVal==ReturnCodes.BadUserNameOrPassword)
 			{
 				retVal = LoginUser();
 				if(retVal==ReturnCodes.Success)
@@ -593,7 +593,7 @@ namespace ZALDETIA.RemoteDataAccess
 				oReturnCodes = oPPSSecureServices.GetMessageOfTheDayToApplications(ref msgStream);
 				if(oReturnCodes == ReturnCodes.Success)
 				{
-					// A successful call with an empty stream is turned into NoData. The list stays
+					// A successful call with an empty stream is turned into DataNotFoundInDatabase. The list stays
 					// empty in that case.
 					if(msgStream.Length>0)
 					{
@@ -601,7 +601,7 @@ namespace ZALDETIA.RemoteDataAccess
 					}
 					else
 					{
-						oReturnCodes=ReturnCodes.NoData;
+						oReturnCodes=ReturnCodes.DataNotFoundInDatabase;
 					}
 				}
 			}
@@ -622,7 +622,7 @@ namespace ZALDETIA.RemoteDataAccess
 		public ReturnCodes FillMessageOfTheDay(ref clsMessageOfTheDayList oMOTD)
 		{
 			ReturnCodes retVal = FillMessageOfTheDayP(ref oMOTD);
-			if(retVal==ReturnCodes.InvalidLogin)
+			if(retVal==ReturnCodes.BadUserNameOrPassword)
 			{
 				retVal = LoginUser();
 				if(retVal==ReturnCodes.Success)
@@ -652,9 +652,9 @@ namespace ZALDETIA.RemoteDataAccess
 					}
 					else
 					{
-						// A successful call with an empty stream is reported as NoData, and the
+						// A successful call with an empty stream is reported as DataNotFoundInDatabase, and the
 						// list stays empty.
-						oReturnCodes=ReturnCodes.NoData;
+						oReturnCodes=ReturnCodes.DataNotFoundInDatabase;
 					}
 				}
 			}
@@ -675,7 +675,7 @@ namespace ZALDETIA.RemoteDataAccess
 			// passed on, so callers can only detect failure by this value.
 			DateTime dtReturnValue = DateTime.MinValue;
 			ReturnCodes retVal = this.GetLastMsgOfTheDayUpdatedP(UserID, ref dtReturnValue);
-			if(retVal==ReturnCodes.InvalidLogin)
+			if(retVal==ReturnCodes.BadUserNameOrPassword)
 			{
 				retVal = LoginUser();
 				if(retVal==ReturnCodes.Success)
@@ -707,12 +707,12 @@ namespace ZALDETIA.RemoteDataAccess
 		/// </summary>
 		/// <param name="SerializedInputData">string  -  serialized input</param>
 		/// <param name="SerializedOuputData">string  -  serialized output</param>
-		/// <returns>ReturnCodes - the value should only be success or NoData since this could be
+		/// <returns>ReturnCodes - the value should only be success or DataNotFoundInDatabase since this could be
 		/// valid results for incremental changes to the local db</returns>
 		public ReturnCodes GetDataForLocalSync(string SerializedInputData, out string SerializedOuputData)
 		{
 			ReturnCodes oReturnCodes = GetDataForLocalSyncP(SerializedInputData, out SerializedOuputData);
-			if(oReturnCodes==ReturnCodes.InvalidLogin)
+			if(oReturnCodes==ReturnCodes.BadUserNameOrPassword)
 			{
 				oReturnCodes = LoginUser();
 				if(oReturnCodes==ReturnCodes.Success)
@@ -777,7 +777,7 @@ namespace ZALDETIA.RemoteDataAccess
 			lock(this)
 			{
 				ReturnCodes retVal = FillBusinessSegments(ref oA, UserID, Password);
-				if(retVal == ReturnCodes.InvalidLogin)
+				if(retVal == ReturnCodes.BadUserNameOrPassword)
 				{
 					retVal = LoginUser();
 					if(retVal == ReturnCodes.Success)
@@ -843,7 +843,7 @@ namespace ZALDETIA.RemoteDataAccess
 					retCode = oPPSSecureServices.GetUserBusinessSegmentsVersioned("", out Response);
 					// The versioned call has its own re-login and retry. Together with the
 					// wrapper's retry, this can mean up to two logins per public call.
-					if(retCode == ReturnCodes.InvalidLogin)
+					if(retCode == ReturnCodes.BadUserNameOrPassword)
 					{
 						retCode = LoginUser();
 						if(retCode == ReturnCodes.Success)
@@ -874,7 +874,7 @@ namespace ZALDETIA.RemoteDataAccess
 			lock(this)
 			{
 				ReturnCodes retVal = FillUserToBusinessSegments(ref oA, UserID, Password);
-				if(retVal == ReturnCodes.InvalidLogin)
+				if(retVal == ReturnCodes.BadUserNameOrPassword)
 				{
 					retVal = LoginUser();
 					if(retVal == ReturnCodes.Success)
@@ -894,7 +894,7 @@ namespace ZALDETIA.RemoteDataAccess
 		public ReturnCodes FillOrderTypes( ref OrderTypeList alOrderTypes )
 		{
 			ReturnCodes retVal = FillOrderTypesP(ref alOrderTypes);
-			if(retVal==ReturnCodes.InvalidLogin)
+			if(retVal==ReturnCodes.BadUserNameOrPassword)
 			{
 				retVal = LoginUser();
 				if(retVal==ReturnCodes.Success)
@@ -932,7 +932,7 @@ namespace ZALDETIA.RemoteDataAccess
 		public ReturnCodes GetSecuritySettings(ref SecuritySettingsList alSecuritySettings)
 		{
 			ReturnCodes retVal = GetSecuritySettingsP(ref alSecuritySettings);
-			if(retVal==ReturnCodes.InvalidLogin)
+			if(retVal==ReturnCodes.BadUserNameOrPassword)
 			{
 				retVal = LoginUser();
 				if(retVal==ReturnCodes.Success)
@@ -1029,7 +1029,7 @@ namespace ZALDETIA.RemoteDataAccess
 					retCode = oPPSSecureServices.GetCustomLineTypesVersioned("", out Response);
 					// The versioned call has its own re-login and retry, on top of the one in
 					// FillCustomLineTypesClass.
-					if(retCode == ReturnCodes.InvalidLogin)
+					if(retCode == ReturnCodes.BadUserNameOrPassword)
 					{
 						retCode = LoginUser();
 						if(retCode == ReturnCodes.Success)
@@ -1067,7 +1067,7 @@ namespace ZALDETIA.RemoteDataAccess
 			lock(this)
 			{
 				ReturnCodes retVal = FillCustomLineTypes(ref oA, UserID, Password);
-				if(retVal == ReturnCodes.InvalidLogin)
+				if(retVal == ReturnCodes.BadUserNameOrPassword)
 				{
 					retVal = LoginUser();
 					if(retVal == ReturnCodes.Success)

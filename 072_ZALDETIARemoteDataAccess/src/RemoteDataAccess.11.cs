@@ -24,21 +24,21 @@ namespace ZALDETIA.RemoteDataAccess
         /// <summary>
         /// Public entry point. The lock covers the first attempt, the re-login and the retry, so
         /// other locked calls on this instance cannot run in between. The retry happens at most
-        /// once. A second INVALIDSESSION, or any other code, goes straight back to the caller.
+        /// once. A second InvalidSessionID, or any other code, goes straight back to the caller.
         /// </summary>
         public WeltaRia.WebCommon.ReturnCodes FillAccessoryManagement(ref List<ZALDETIA.CommonLibrary.AccessoryManagementInformation> oManagedAccessory)
         {
             lock (this)
             {
-                // Only INVALIDSESSION triggers a new login. FAILURE and every other code are
+                // Only InvalidSessionID triggers a new login. FAILURE and every other code are
                 // returned as they are.
                 ReturnCodes rc = FillAccessoryManagementP(ref oManagedAccessory);
-                if (rc == ReturnCodes.INVALIDSESSION)
+                if (rc == ReturnCodes.InvalidSessionID)
                 {
                     // If the login fails, its return code replaces the session error and no retry
                     // is made.
                     rc = LoginUser();
-                    if (rc == ReturnCodes.SUCCESS)
+                    if (rc == ReturnCodes.Success)
                     {
                         rc = FillAccessoryManagementP(ref oManagedAccessory);
                     }
@@ -71,7 +71,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetSecureServices(out oSecureServices, out iServerVersion, out rc))
             {
                 rc = oSecureServices.GetAccessoryManagement(ref Serialize);
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     // The service sends the payload compressed. It must be decompressed before it
                     // is parsed as XML.
@@ -164,10 +164,10 @@ namespace ZALDETIA.RemoteDataAccess
                 if (GetQuoteService(out oQuoteService, out iServerVersion, out returnCode))
                 {
                     returnCode = oQuoteService.IsQuoteLocked(QuoteID, ref LockedStatus);
-                    if (returnCode == ReturnCodes.INVALIDSESSION)// session has timed out, grab new session
+                    if (returnCode == ReturnCodes.InvalidSessionID)// session has timed out, grab new session
                     {
                         returnCode = LoginUser();
-                        if (returnCode == ReturnCodes.SUCCESS)
+                        if (returnCode == ReturnCodes.Success)
                         {
                             returnCode = oQuoteService.IsQuoteLocked(QuoteID, ref LockedStatus);
                         }
@@ -221,10 +221,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 ReturnCodes rc = ImportLineItemP(ref lIMSerialization, eImportLineType, sImportCriteria, ref sReturnMessage);
-                if (rc == ReturnCodes.INVALIDSESSION)// invalid session,get new session
+                if (rc == ReturnCodes.InvalidSessionID)// invalid session,get new session
                 {
                     rc = LoginUser();
-                    if (rc == ReturnCodes.SUCCESS)
+                    if (rc == ReturnCodes.Success)
                     {
                         rc = ImportLineItemP(ref lIMSerialization, eImportLineType, sImportCriteria, ref sReturnMessage);
                     }
@@ -260,10 +260,10 @@ namespace ZALDETIA.RemoteDataAccess
             NomenclaturePKTestResultData nomenclaturedata = new NomenclaturePKTestResultData();
 
             ReturnCodes rc = GetNomenclatureTestResultDataP(id, ref nomenclaturedata);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetNomenclatureTestResultDataP(id, ref nomenclaturedata);
                 }
@@ -281,12 +281,12 @@ namespace ZALDETIA.RemoteDataAccess
 
             // The call is made only to a server reporting version 3 or later. With an older or
             // unknown version, the method returns the code from GetQuoteService (which can be
-            // SUCCESS) and leaves the data empty.
+            // Success) and leaves the data empty.
             if (GetQuoteService(out oQuoteService, out iServerVersion, out returnCode) && 
                 iServerVersion.HasValue && iServerVersion.Value >= 3)
             {
                 returnCode = oQuoteService.GetNomenclatureTestResultData(id, out value);
-                if (returnCode == ReturnCodes.SUCCESS)
+                if (returnCode == ReturnCodes.Success)
                 {
                     // Data is decompressed before LoadSerialization, which expects plain text.
                     value = DecompressData(value);
@@ -311,10 +311,10 @@ namespace ZALDETIA.RemoteDataAccess
             PKTestGroupList pkTestGroupList = new PKTestGroupList();
 
             ReturnCodes rc = GetAllPKTestGroupsP(clientID, BusSegID, marketSegID, ref pkTestGroupList);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetAllPKTestGroupsP(clientID, BusSegID, marketSegID, ref pkTestGroupList);
                 }
@@ -349,9 +349,9 @@ namespace ZALDETIA.RemoteDataAccess
 
                 // note that the original serialization will return only a list of IDs.
                 rc = oQuoteService.GetAllPKTestGroups(ref quotePackageIDs, oUser.UserID, oUser.MachineID, clientID, busSegID, marketSegID);
-                // SUCCESS with a null or empty ID array leaves alList untouched and returns
-                // SUCCESS.
-                if (rc == ReturnCodes.SUCCESS && quotePackageIDs != null && quotePackageIDs.Length > 0)
+                // Success with a null or empty ID array leaves alList untouched and returns
+                // Success.
+                if (rc == ReturnCodes.Success && quotePackageIDs != null && quotePackageIDs.Length > 0)
                 {
                     // The output parameter must always be set to something, even if it's empty.
                     string CompressedQuoteDataPackage = "";
@@ -362,7 +362,7 @@ namespace ZALDETIA.RemoteDataAccess
                         rc = oQuoteService.GetCompressedQuotePackage(quotePackageIDs[quoteindex], oUser.UserID, oUser.MachineID, Guid.Empty, ref CompressedQuoteDataPackage);
                         // Stopping at the first failed package keeps rc non-successful, so the
                         // partial byte stream is never decompressed or loaded.
-                        if (rc != ReturnCodes.SUCCESS)
+                        if (rc != ReturnCodes.Success)
                             break;
                         // Each package arrives Base64 encoded. Invalid Base64 throws
                         // FormatException, which is not caught here.
@@ -372,7 +372,7 @@ namespace ZALDETIA.RemoteDataAccess
                         dataStream.Write(buffer, 0, buffer.Length);
                     }
                     // Server-side calls succeeded, so get the collection of bytes.
-                    if (rc == ReturnCodes.SUCCESS)
+                    if (rc == ReturnCodes.Success)
                     {
                         byte[] imageData = dataStream.ToArray();
                         Serialization = DecompressData(imageData);
@@ -407,10 +407,10 @@ namespace ZALDETIA.RemoteDataAccess
             PKTestGroup pkTestGroup = new PKTestGroup();
 
             ReturnCodes rc = GetPKTestGroupP(Name, clientID, ref pkTestGroup);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetPKTestGroupP(Name, clientID, ref pkTestGroup);
                 }
@@ -431,7 +431,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // Group names are looked up within clientID. The same name may exist under another
                 // client.
                 rc = oQuoteService.GetPKTestGroupByName(Name, clientID, ref Serialization);
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     Serialization = DecompressData(Serialization);
                     pkTestGroup.LoadSerialization(Serialization);
@@ -446,10 +446,10 @@ namespace ZALDETIA.RemoteDataAccess
             PKTestGroup pkTestGroup = new PKTestGroup();
 
             ReturnCodes rc = GetPKTestGroupP(ID, ref pkTestGroup);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetPKTestGroupP(ID, ref pkTestGroup);
                 }
@@ -468,7 +468,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetQuoteService(out oQuoteService, out iServerVersion, out rc))
             {
                 rc = oQuoteService.GetPKTestGroup(ID, ref Serialization);
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     Serialization = DecompressData(Serialization);
                     pkTestGroup.LoadSerialization(Serialization);
@@ -483,10 +483,10 @@ namespace ZALDETIA.RemoteDataAccess
             bool pkGroupExists = false;
 
             ReturnCodes returnCode = PKGroupExistsP(PKTestGroupID, ref pkGroupExists);
-            if (returnCode == ReturnCodes.INVALIDSESSION)
+            if (returnCode == ReturnCodes.InvalidSessionID)
             {
                 returnCode = LoginUser();
-                if (returnCode == ReturnCodes.SUCCESS)
+                if (returnCode == ReturnCodes.Success)
                 {
                     returnCode = PKGroupExistsP(PKTestGroupID, ref pkGroupExists);
                 }
@@ -514,10 +514,10 @@ namespace ZALDETIA.RemoteDataAccess
             bool pkGroupExists = false;
 
             ReturnCodes rc = PKGroupExistsP(name, clientID, ref pkGroupExists);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = PKGroupExistsP(name, clientID, ref pkGroupExists);
                 }
@@ -545,10 +545,10 @@ namespace ZALDETIA.RemoteDataAccess
             bool pkTestExists = false;
 
             ReturnCodes rc = PKTestExistsP(PKTestID, ref pkTestExists);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = PKTestExistsP(PKTestID, ref pkTestExists);
                 }
@@ -582,10 +582,10 @@ namespace ZALDETIA.RemoteDataAccess
             Guid clientID = Guid.Empty;
 
             ReturnCodes rc = GetClientIDFromPKGroupP(PKTestGroupID, ref clientID);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetClientIDFromPKGroupP(PKTestGroupID, ref clientID);
                 }
@@ -633,10 +633,10 @@ namespace ZALDETIA.RemoteDataAccess
             int pkTestGroupID = 0;
 
             ReturnCodes rc = AddPKTestGroupP(Group, out pkTestGroupID);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = AddPKTestGroupP(Group, out pkTestGroupID);
                 }
@@ -670,10 +670,10 @@ namespace ZALDETIA.RemoteDataAccess
             // Failures are not reported to the caller. Only an expired session is retried, and
             // once only.
             ReturnCodes rc = DeletePKTestGroupP(ID);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = DeletePKTestGroupP(ID);
                 }
@@ -700,10 +700,10 @@ namespace ZALDETIA.RemoteDataAccess
             PKTestList pkTestList = new PKTestList();
 
             ReturnCodes rc = GetAllPKTestsLimitedInfoP(PKTestGroupID, includePriceMods, ref pkTestList);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetAllPKTestsLimitedInfoP(PKTestGroupID, includePriceMods, ref pkTestList);
                 }
@@ -726,7 +726,7 @@ namespace ZALDETIA.RemoteDataAccess
 
                 // note that the original serialization will return only a list of IDs.
                 rc = oQuoteService.GetAllPKTestsLimitedInfo(ref quotePackageIDs, oUser.UserID, oUser.MachineID, PKTestGroupID, includePriceMods);
-                if (rc == ReturnCodes.SUCCESS && quotePackageIDs != null && quotePackageIDs.Length > 0)
+                if (rc == ReturnCodes.Success && quotePackageIDs != null && quotePackageIDs.Length > 0)
                 {
                     // The output parameter must always be set to something, even if it's empty.
                     string CompressedQuoteDataPackage = "";
@@ -737,13 +737,13 @@ namespace ZALDETIA.RemoteDataAccess
                         rc = oQuoteService.GetCompressedQuotePackage(quotePackageIDs[quoteindex], oUser.UserID, oUser.MachineID, Guid.Empty, ref CompressedQuoteDataPackage);
                         // The first failed package ends the loop, and the list stays as the caller
                         // passed it.
-                        if (rc != ReturnCodes.SUCCESS)
+                        if (rc != ReturnCodes.Success)
                             break;
                         byte[] buffer = System.Convert.FromBase64String(CompressedQuoteDataPackage);
                         dataStream.Write(buffer, 0, buffer.Length);
                     }
                     // Server-side calls succeeded, so get the collection of bytes.
-                    if (rc == ReturnCodes.SUCCESS)
+                    if (rc == ReturnCodes.Success)
                     {
                         // All package bytes are decompressed together, in the order the IDs were
                         // returned.
@@ -763,10 +763,10 @@ namespace ZALDETIA.RemoteDataAccess
             PKTestList pkTestList = new PKTestList();
 
             ReturnCodes rc = GetAllPKTestsP(ID, ref pkTestList);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetAllPKTestsP(ID, ref pkTestList);
                 }
@@ -789,7 +789,7 @@ namespace ZALDETIA.RemoteDataAccess
 
                 // note that the original serialization will return only a list of IDs.
                 rc = oQuoteService.GetAllPKTests(ref quotePackageIDs, oUser.UserID, oUser.MachineID, ID);
-                if (rc == ReturnCodes.SUCCESS && quotePackageIDs != null && quotePackageIDs.Length > 0)
+                if (rc == ReturnCodes.Success && quotePackageIDs != null && quotePackageIDs.Length > 0)
                 {
                     // The output parameter must always be set to something, even if it's empty.
                     string CompressedQuoteDataPackage = "";
@@ -798,13 +798,13 @@ namespace ZALDETIA.RemoteDataAccess
                         // The output parameter must always be set to something, even if it's empty.
                         CompressedQuoteDataPackage = "";
                         rc = oQuoteService.GetCompressedQuotePackage(quotePackageIDs[quoteindex], oUser.UserID, oUser.MachineID, Guid.Empty, ref CompressedQuoteDataPackage);
-                        if (rc != ReturnCodes.SUCCESS)
+                        if (rc != ReturnCodes.Success)
                             break;
                         byte[] buffer = System.Convert.FromBase64String(CompressedQuoteDataPackage);
                         dataStream.Write(buffer, 0, buffer.Length);
                     }
                     // Server-side calls succeeded, so get the collection of bytes.
-                    if (rc == ReturnCodes.SUCCESS)
+                    if (rc == ReturnCodes.Success)
                     {
                         byte[] imageData = dataStream.ToArray();
                         Serialization = DecompressData(imageData);
@@ -822,10 +822,10 @@ namespace ZALDETIA.RemoteDataAccess
             PKTest pkTest = new PKTest();
 
             ReturnCodes rc = GetPKTestP(Name, GroupID, ref pkTest);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetPKTestP(Name, GroupID, ref pkTest);
                 }
@@ -845,7 +845,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 // Test names are looked up within GroupID.
                 rc = oQuoteService.GetPKTestByName(Name, GroupID, ref Serialization);
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     Serialization = DecompressData(Serialization);
                     pkTest.LoadSerialization(Serialization);
@@ -860,10 +860,10 @@ namespace ZALDETIA.RemoteDataAccess
             PKTest pkTest = new PKTest();
 
             ReturnCodes rc = GetPKTestP(ID, ref pkTest);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetPKTestP(ID, ref pkTest);
                 }
@@ -882,7 +882,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetQuoteService(out oQuoteService, out iServerVersion, out rc))
             {
                 rc = oQuoteService.GetPKTest(ID, ref Serialization);
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     Serialization = DecompressData(Serialization);
                     pkTest.LoadSerialization(Serialization);
@@ -895,10 +895,10 @@ namespace ZALDETIA.RemoteDataAccess
         public void DeletePKTest(int ID)
         {
             ReturnCodes rc = DeletePKTestP(ID);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = DeletePKTestP(ID);
                 }
@@ -925,10 +925,10 @@ namespace ZALDETIA.RemoteDataAccess
         public void MovePKTest(int PKTestID, int GroupID)
         {
             ReturnCodes rc = MovePKTestP(PKTestID, GroupID);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = MovePKTestP(PKTestID, GroupID);
                 }
@@ -956,10 +956,10 @@ namespace ZALDETIA.RemoteDataAccess
             int iPKTestID = -1; // default value is -1
 
             ReturnCodes rc = AddPKTestP(Test, out iPKTestID);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = AddPKTestP(Test, out iPKTestID);
                 }
@@ -1095,19 +1095,19 @@ namespace ZALDETIA.RemoteDataAccess
         /// <returns>     
         /// Specifically:
         /// <br>FAILURE if validation fails/request is invalid.</br>
-        /// <br>SUCCESS if search finds no results at all OR if data found and 
+        /// <br>Success if search finds no results at all OR if data found and 
         /// all is well.</br>
         /// </returns>
         public ReturnCodes FillReasonCodes(ref ReasonCodeList rcl)
         {
             // Not locked. Otherwise it follows the usual pattern of one re-login and one retry on
-            // INVALIDSESSION.
+            // InvalidSessionID.
             ReturnCodes rc = FillReasonCodesP(ref rcl);
-            if (rc == ReturnCodes.INVALIDSESSION)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
-                // A failed login code is returned in place of INVALIDSESSION.
+                // A failed login code is returned in place of InvalidSessionID.
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = FillReasonCodesP(ref rcl);
                 }

@@ -61,13 +61,13 @@ namespace ZALDETIA.RemoteDataAccess
 		#region ResponsibilityCodes
 
 		/// <summary>
-		/// These public wrappers retry exactly once after a NotAuthenticated result. A second
+		/// These public wrappers retry exactly once after an InvalidSessionID result. A second
 		/// failure to authenticate is returned unchanged.
 		/// </summary>
 		public ReturnCodes FillResponsibilityCodes(ref ResponsibilityCodeList rcl)
 		{
 			ReturnCodes rtc = FillResponsibilityCodesP(ref rcl);
-			if (rtc == ReturnCodes.NotAuthenticated)
+			if (rtc == ReturnCodes.InvalidSessionID)
 			{
 				rtc = LoginUser();
 				if (rtc == ReturnCodes.Success)
@@ -112,7 +112,7 @@ namespace ZALDETIA.RemoteDataAccess
 		public ReturnCodes GetDisclaimersForClient(Guid clientID, out ClientDisclaimerList lstDisclaimers)
 		{
 			ReturnCodes rt = GetDisclaimersForClientP(clientID, out lstDisclaimers);
-			if (rt == ReturnCodes.NotAuthenticated)
+			if (rt == ReturnCodes.InvalidSessionID)
 			{
 				rt = LoginUser();
 				if (rt == ReturnCodes.Success)
@@ -125,7 +125,7 @@ namespace ZALDETIA.RemoteDataAccess
 		public ReturnCodes DeleteClientDisclaimer(int id)
 		{
 			ReturnCodes rt = DeleteClientDisclaimerP(id);
-			if (rt == ReturnCodes.NotAuthenticated)
+			if (rt == ReturnCodes.InvalidSessionID)
 			{
 				rt = LoginUser();
 				if (rt == ReturnCodes.Success)
@@ -138,7 +138,7 @@ namespace ZALDETIA.RemoteDataAccess
 		public ReturnCodes SaveClientDisclaimer(ClientDisclaimer disclaimer)
 		{
 			ReturnCodes rt = SaveClientDisclaimerP(disclaimer);
-			if (rt == ReturnCodes.NotAuthenticated)
+			if (rt == ReturnCodes.InvalidSessionID)
 			{
 				rt = LoginUser();
 				if (rt == ReturnCodes.Success)
@@ -151,7 +151,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes SetClientDisclaimerAsDefault(int ID, int value)
         {
             ReturnCodes rt = SetClientDisclaimerAsDefaultP(ID, value);
-            if (rt == ReturnCodes.NotAuthenticated)
+            if (rt == ReturnCodes.InvalidSessionID)
             {
                 rt = LoginUser();
                 if (rt == ReturnCodes.Success)
@@ -165,7 +165,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes GetClientDisclaimersForUser(out ClientDisclaimerList lstClientDisclaimerList, Guid userID, Guid clientID)
         {
             ReturnCodes rt = GetClientDisclaimersForUserP(out lstClientDisclaimerList, userID, clientID);
-            if (rt == ReturnCodes.NotAuthenticated)
+            if (rt == ReturnCodes.InvalidSessionID)
             {
                 rt = LoginUser();
                 if (rt == ReturnCodes.Success)
@@ -289,7 +289,7 @@ namespace ZALDETIA.RemoteDataAccess
                 try
                 {
                     rtc = SendUploadQuoteLoggingInfoP(info, ref error);
-                    if (rtc == ReturnCodes.NotAuthenticated)
+                    if (rtc == ReturnCodes.InvalidSessionID)
                     {
                         rtc = LoginUser();
                         if (rtc == ReturnCodes.Success)
@@ -300,7 +300,7 @@ namespace ZALDETIA.RemoteDataAccess
                 }
                 catch (ThreadAbortException)
                 {
-                    rtc = ReturnCodes.ThreadAbort;
+                    rtc = ReturnCodes.Canceled;
                 }
                 catch (Exception ex)
                 {
@@ -320,7 +320,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 //MinVersion 4 for LoggingInfo
                 if (version != null && version < 4)
-                    rtc = ReturnCodes.QuoteServiceDLLMismatch;
+                    rtc = ReturnCodes.IncompatibleVersion;
                 else
                     rtc = xws.SendUploadQuoteLoggingInfo(info.GetSerialization(), ref error);
             }
@@ -340,10 +340,10 @@ namespace ZALDETIA.RemoteDataAccess
                 ReturnCodes rtc;
                 try
                 {
-                    // A NotAuthenticated result triggers one re-login and one retry. The retry
+                    // An InvalidSessionID result triggers one re-login and one retry. The retry
                     // generates a fresh UniqueTransactionID and uploads all chunks again.
                     rtc = SaveQuoteWrap(oQuote, ref sXML, alHashCodes, UpdateQuoteStatus);
-                    if (rtc == ReturnCodes.NotAuthenticated)
+                    if (rtc == ReturnCodes.InvalidSessionID)
                     {
                         rtc = LoginUser();
                         if (rtc == ReturnCodes.Success)
@@ -354,7 +354,7 @@ namespace ZALDETIA.RemoteDataAccess
                 }
                 catch (ThreadAbortException)
                 {
-                    rtc = ReturnCodes.ThreadAbort;
+                    rtc = ReturnCodes.Canceled;
                 }
                 catch (Exception ex)
                 {

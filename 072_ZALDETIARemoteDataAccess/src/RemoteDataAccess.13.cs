@@ -44,13 +44,13 @@ namespace ZALDETIA.RemoteDataAccess
                 {
                     rc = pd.GetLockUserNameAndTime(QuoteID, ref LockName, ref LockTime);
 
-                    // LOGINNEEDED triggers exactly one login and one retry. If the retry also
-                    // returns LOGINNEEDED, that code is returned as it is.
-                    if (rc == ReturnCodes.LOGINNEEDED)
+                    // InvalidSessionID triggers exactly one login and one retry. If the retry also
+                    // returns InvalidSessionID, that code is returned as it is.
+                    if (rc == ReturnCodes.InvalidSessionID)
                     {
                         rc = LoginUser();
 
-                        if (rc == ReturnCodes.SUCCESS)
+                        if (rc == ReturnCodes.Success)
                         {
                             // The retry writes LockName and LockTime again. Callers see only the
                             // values from the last call made.
@@ -66,18 +66,18 @@ namespace ZALDETIA.RemoteDataAccess
 
         /// <summary>
         /// Every public method below follows the same pattern. Call the private P version, and on
-        /// LOGINNEEDED log in and call it once more. Any login failure code is returned in place of
-        /// LOGINNEEDED.
+        /// InvalidSessionID log in and call it once more. Any login failure code is returned in place of
+        /// InvalidSessionID.
         /// </summary>
         public ReturnCodes GetAllClients(out DataSet ClientData, ClientFilter filter)
         {
             ReturnCodes rc = GetAllClientsP(out ClientData, filter);
 
-            if (rc == ReturnCodes.LOGINNEEDED)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
 
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     // The out DataSet is reassigned by the retry. A failed second attempt leaves
                     // it null.
@@ -91,11 +91,11 @@ namespace ZALDETIA.RemoteDataAccess
         {
             ReturnCodes rc = GetAllClientsP(out ClientData, filter, searchFields);
 
-            if (rc == ReturnCodes.LOGINNEEDED)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
 
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetAllClientsP(out ClientData, filter, searchFields);
                 }
@@ -107,11 +107,11 @@ namespace ZALDETIA.RemoteDataAccess
         {
             ReturnCodes rc = GetAllClientsP(out ClientData, Filter, CheckForSubAccounts);
 
-            if (rc == ReturnCodes.LOGINNEEDED)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
 
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetAllClientsP(out ClientData, Filter, CheckForSubAccounts);
                 }
@@ -123,11 +123,11 @@ namespace ZALDETIA.RemoteDataAccess
         {
             ReturnCodes rc = GetAllClientsP(out ClientData, filter, ParentClientID);
 
-            if (rc == ReturnCodes.LOGINNEEDED)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
 
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetAllClientsP(out ClientData, filter, ParentClientID);
                 }
@@ -140,11 +140,11 @@ namespace ZALDETIA.RemoteDataAccess
         {
             ReturnCodes rc = GetAllClientsP(out ClientData, filter, ParentClientID, ExcludeParent);
 
-            if (rc == ReturnCodes.LOGINNEEDED)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
 
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetAllClientsP(out ClientData, filter, ParentClientID, ExcludeParent);
                 }
@@ -156,11 +156,11 @@ namespace ZALDETIA.RemoteDataAccess
         {
             ReturnCodes rc = GetAllClientsP(out ClientData, Filter, searchFields, CheckForSubAccounts);
 
-            if (rc == ReturnCodes.LOGINNEEDED)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
 
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetAllClientsP(out ClientData, Filter, searchFields, CheckForSubAccounts);
                 }
@@ -172,11 +172,11 @@ namespace ZALDETIA.RemoteDataAccess
         {
             ReturnCodes rc = GetAllClientsP(out ClientData, Filter, searchFields, CheckForSubAccounts, SearchShipAddresses);
 
-            if (rc == ReturnCodes.LOGINNEEDED)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
 
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetAllClientsP(out ClientData, Filter, searchFields, CheckForSubAccounts, SearchShipAddresses);
                 }
@@ -188,11 +188,11 @@ namespace ZALDETIA.RemoteDataAccess
         {
             ReturnCodes rc = GetAllClientsP(out ClientData, filter, searchFields, ParentClientID, ExcludeParent);
 
-            if (rc == ReturnCodes.LOGINNEEDED)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
 
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetAllClientsP(out ClientData, filter, searchFields, ParentClientID, ExcludeParent);
                 }
@@ -203,11 +203,11 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes GetParentClients(out NameGUIDList nameGuidList)
         {
             ReturnCodes rc = GetParentClientsP(out nameGuidList);
-            if (rc == ReturnCodes.LOGINNEEDED)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
 
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetParentClientsP(out nameGuidList);
                 }
@@ -219,11 +219,11 @@ namespace ZALDETIA.RemoteDataAccess
         {
             ReturnCodes rc = GetChildClientsP(out nameGuidList);
 
-            if (rc == ReturnCodes.LOGINNEEDED)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
 
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetChildClientsP(out nameGuidList);
                 }
@@ -234,10 +234,10 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes GetUsersToClients(out List<Guid> alList, Guid UserID)
         {
             ReturnCodes rc = GetUsersToClientsP(out alList, UserID);
-            if (rc == ReturnCodes.LOGINNEEDED)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetUsersToClientsP(out alList, UserID);
                 }
@@ -249,11 +249,11 @@ namespace ZALDETIA.RemoteDataAccess
         {
             ReturnCodes rc = GetClientIDsForIntegrationIDP(out guidList, IntegrationID);
 
-            if (rc == ReturnCodes.LOGINNEEDED)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
 
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetClientIDsForIntegrationIDP(out guidList, IntegrationID);
                 }
@@ -266,10 +266,10 @@ namespace ZALDETIA.RemoteDataAccess
         {
             ReturnCodes rc = GetClientExternalClientSearchUpdateTimeStampP(ClientID, vendor, out TimeStamp);
 
-            if (rc == ReturnCodes.LOGINNEEDED)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetClientExternalClientSearchUpdateTimeStampP(ClientID, vendor, out TimeStamp);
                 }
@@ -303,7 +303,7 @@ namespace ZALDETIA.RemoteDataAccess
                                         ParentClientID,
                                         ExcludeParent,
                                         out data);
-                if (ret == ReturnCodes.SUCCESS && data != null)
+                if (ret == ReturnCodes.Success && data != null)
                 {
                     // The payload is a string holding compressed binary. It must be decompressed
                     // before the DataSet can be deserialized.
@@ -324,7 +324,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // needs to be string
                 string data = null;
                 ret = pd.GetAllClients(Convert.ToInt32(filter), out data);
-                if (ret == ReturnCodes.SUCCESS && data != null)
+                if (ret == ReturnCodes.Success && data != null)
                 {
                     ClientData = AdoNetHelper.DeserializeDataSet(DecompressCompressedBinaryData(data));
                 }
@@ -345,7 +345,7 @@ namespace ZALDETIA.RemoteDataAccess
                 ret = pd.GetAllClients2(Convert.ToInt32(filter),
                                         searchFields.GetSerialization(),
                                         out data);
-                if (ret == ReturnCodes.SUCCESS && data != null)
+                if (ret == ReturnCodes.Success && data != null)
                 {
                     ClientData = AdoNetHelper.DeserializeDataSet(DecompressCompressedBinaryData(data));
                 }
@@ -366,7 +366,7 @@ namespace ZALDETIA.RemoteDataAccess
                 ret = pd.GetAllClients3(Convert.ToInt32(Filter),
                                         CheckForSubAccounts,
                                         out data);
-                if (ret == ReturnCodes.SUCCESS && data != null)
+                if (ret == ReturnCodes.Success && data != null)
                 {
                     ClientData = AdoNetHelper.DeserializeDataSet((DecompressCompressedBinaryData(data)));
                 }
@@ -387,7 +387,7 @@ namespace ZALDETIA.RemoteDataAccess
                 ret = pd.GetAllClients4(Convert.ToInt32(filter),
                                         ParentClientID,
                                         out data);
-                if (ret == ReturnCodes.SUCCESS && data != null)
+                if (ret == ReturnCodes.Success && data != null)
                 {
                     ClientData = AdoNetHelper.DeserializeDataSet((DecompressCompressedBinaryData(data)));
                 }
@@ -409,7 +409,7 @@ namespace ZALDETIA.RemoteDataAccess
                                         ParentClientID,
                                         ExcludeParent,
                                         out data);
-                if (ret == ReturnCodes.SUCCESS && data != null)
+                if (ret == ReturnCodes.Success && data != null)
                 {
                     ClientData = AdoNetHelper.DeserializeDataSet((DecompressCompressedBinaryData(data)));
                 }
@@ -431,7 +431,7 @@ namespace ZALDETIA.RemoteDataAccess
                                         searchFields.GetSerialization(),
                                         CheckForSubAccounts,
                                         out data);
-                if (ret == ReturnCodes.SUCCESS && data != null)
+                if (ret == ReturnCodes.Success && data != null)
                 {
                     ClientData = AdoNetHelper.DeserializeDataSet((DecompressCompressedBinaryData(data)));
                 }
@@ -454,7 +454,7 @@ namespace ZALDETIA.RemoteDataAccess
                                         CheckForSubAccounts,
                                         SearchShipAddresses,
                                         out data);
-                if (ret == ReturnCodes.SUCCESS && data != null)
+                if (ret == ReturnCodes.Success && data != null)
                 {
                     ClientData = AdoNetHelper.DeserializeDataSet((DecompressCompressedBinaryData(data)));
                 }
@@ -474,7 +474,7 @@ namespace ZALDETIA.RemoteDataAccess
                 string data = null;
                 // UserID is not sent. The server answers for the session's logged-in user.
                 ret = pd.GetUsersToClients(out data);
-                if (ret == ReturnCodes.SUCCESS && data != null)
+                if (ret == ReturnCodes.Success && data != null)
                 {
                     // This payload is compressed UTF-8 text, not binary, so it uses the UTF-8
                     // decompressor.
@@ -495,7 +495,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 string data = null;
                 ret = pd.GetParentClients(out data);
-                if (ret == ReturnCodes.SUCCESS && data != null)
+                if (ret == ReturnCodes.Success && data != null)
                 {
                     // Loads into the existing empty list, so the list is only filled when the call
                     // succeeds.
@@ -515,7 +515,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 string data = null;
                 ret = pd.GetChildClients(out data);
-                if (ret == ReturnCodes.SUCCESS && data != null)
+                if (ret == ReturnCodes.Success && data != null)
                 {
                     nameGuidList.LoadSerialization(DecompressUTF8Data(data));
                 }
@@ -553,7 +553,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 string data = null;
                 ret = pd.GetClientIDsForIntegrationID(IntegrationID, out data);
-                if (ret == ReturnCodes.SUCCESS && data != null)
+                if (ret == ReturnCodes.Success && data != null)
                 {
                     guidList = BaseSerializationHelper.LoadSerialization<Guid>(DecompressUTF8Data(data));
                 }
@@ -567,11 +567,11 @@ namespace ZALDETIA.RemoteDataAccess
 		{
 			ReturnCodes rc = GetFaxDataTypeP(out FaxDataType);
 
-			if (rc == ReturnCodes.LOGINNEEDED)
+			if (rc == ReturnCodes.InvalidSessionID)
 			{
 				rc = LoginUser();
 
-				if (rc == ReturnCodes.SUCCESS)
+				if (rc == ReturnCodes.Success)
 				{
 					rc = GetFaxDataTypeP(out FaxDataType);
 				}
@@ -604,10 +604,10 @@ namespace ZALDETIA.RemoteDataAccess
 		public ReturnCodes SaveFaxQueueData(FaxQueueData faxQueueData )
 		{
 			ReturnCodes rc = SaveFaxQueueDataP(faxQueueData);
-			if(rc == ReturnCodes.LOGINNEEDED )
+			if(rc == ReturnCodes.InvalidSessionID )
 			{
 				rc = LoginUser();
-				if(rc == ReturnCodes.SUCCESS )
+				if(rc == ReturnCodes.Success )
 				{
 					rc = SaveFaxQueueDataP(faxQueueData);
 				}
@@ -654,7 +654,7 @@ namespace ZALDETIA.RemoteDataAccess
 			}
             else
             {
-                // As in GetFaxQueueDataP, a missing service becomes FAILURE, not LOGINNEEDED, so
+                // As in GetFaxQueueDataP, a missing service becomes FAILURE, not InvalidSessionID, so
                 // SaveFaxQueueData does not log in again for it.
                 ret = ReturnCodes.FAILURE;
             }
@@ -664,10 +664,10 @@ namespace ZALDETIA.RemoteDataAccess
 		public ReturnCodes GetFaxQueueForDisplay(Guid QuoteID, FaxStatuses Status, out FaxQueueDataList FaxQueueDataList)
 		{
 			ReturnCodes rc = GetFaxQueueForDisplayP(QuoteID, Status, out FaxQueueDataList);
-			if(rc == ReturnCodes.LOGINNEEDED)
+			if(rc == ReturnCodes.InvalidSessionID)
 			{
 				rc = LoginUser();
-				if(rc == ReturnCodes.SUCCESS)
+				if(rc == ReturnCodes.Success)
 				{
 					rc = GetFaxQueueForDisplayP(QuoteID, Status, out FaxQueueDataList);
 				}
@@ -686,10 +686,10 @@ namespace ZALDETIA.RemoteDataAccess
 			{
 				string sFax;
 				ret = pd.GetFaxQueueForDisplay(QuoteID, Status, out sFax);
-				if(ret == ReturnCodes.SUCCESS )
+				if(ret == ReturnCodes.Success )
 				{
 					FaxQueueDataList = new FaxQueueDataList();
-					// LoadSerialization runs on any SUCCESS, with no check for a null sFax, unlike
+					// LoadSerialization runs on any Success, with no check for a null sFax, unlike
 					// the client lookups.
 					FaxQueueDataList.LoadSerialization(sFax);
 				}
@@ -706,10 +706,10 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes FindQuoteByDesignName(string DesignName, bool SetReadOnly, out Guid QuoteID)
 		{
 			ReturnCodes rc = FindQuoteByDesignNameP(DesignName, SetReadOnly, out QuoteID);
-			if(rc == ReturnCodes.LOGINNEEDED )
+			if(rc == ReturnCodes.InvalidSessionID )
 			{
 				rc = LoginUser();
-				if(rc == ReturnCodes.SUCCESS )
+				if(rc == ReturnCodes.Success )
 				{
 					rc = FindQuoteByDesignNameP(DesignName, SetReadOnly, out QuoteID);
 				}
@@ -735,10 +735,10 @@ namespace ZALDETIA.RemoteDataAccess
 		public ReturnCodes LoadEDIString(Guid LineItemID, out string EDIString)
 		{
 			ReturnCodes rc = LoadEDIStringP(LineItemID, out EDIString);
-			if(rc == ReturnCodes.LOGINNEEDED)
+			if(rc == ReturnCodes.InvalidSessionID)
 			{
 				rc = LoginUser();
-				if(rc == ReturnCodes.SUCCESS)
+				if(rc == ReturnCodes.Success)
 				{
 					rc = LoadEDIStringP(LineItemID, out EDIString);
 				}
@@ -766,10 +766,10 @@ namespace ZALDETIA.RemoteDataAccess
 		{
 			ReturnCodes rc = GetFaxQueueDataP(FaxQueueID, out FaxQueueData);
 
-			if (rc == ReturnCodes.LOGINNEEDED)
+			if (rc == ReturnCodes.InvalidSessionID)
 			{
 				rc = LoginUser();
-				if (rc == ReturnCodes.SUCCESS)
+				if (rc == ReturnCodes.Success)
 				{
 					rc = GetFaxQueueDataP(FaxQueueID, out FaxQueueData);
 				}
@@ -794,7 +794,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // Fetch the queue record without its fax bytes first. The bytes come separately,
                 // in chunks, so the metadata is not held up by the size of the fax.
                 ret = pd.GetFaxQueueDataWithoutFaxData(FaxQueueID, ref sfqd);
-				if(ret == ReturnCodes.SUCCESS)
+				if(ret == ReturnCodes.Success)
 				{
 					FaxQueueData = new FaxQueueData();
 					FaxQueueData.LoadSerialization(sfqd);
@@ -802,7 +802,7 @@ namespace ZALDETIA.RemoteDataAccess
                     // Each chunk ID is fetched below, in the order it is given.
                     ret = pd.PreChunkFaxQueueData(FaxQueueID, ref guidList, oUser.UserID, oUser.MachineID);
 
-                    if (ret == ReturnCodes.SUCCESS)
+                    if (ret == ReturnCodes.Success)
                     {
                         // Gathers the zipped chunks in order before unzipping.
                         MemoryStream ms = new MemoryStream();
@@ -815,7 +815,7 @@ namespace ZALDETIA.RemoteDataAccess
                             ret = pd.GetCompressedQuotePackage(remoteBytesID, oUser.UserID, oUser.MachineID, Guid.Empty, ref bytesString);
                             // The first failed chunk stops the loop. FaxQueueData is then non-null
                             // but its FaxData is left unset, and the failing code is returned.
-                            if (ret != ReturnCodes.SUCCESS)
+                            if (ret != ReturnCodes.Success)
                                 break;
                             // Each chunk arrives as a base64 string of zipped bytes and must be
                             // decoded before it is appended.
@@ -823,7 +823,7 @@ namespace ZALDETIA.RemoteDataAccess
                             ms.Write(zippedbytes, 0, zippedbytes.Length);
                         }
                         // Unzip only if every chunk arrived. A partial stream would not unpack.
-                        if (ret == ReturnCodes.SUCCESS)
+                        if (ret == ReturnCodes.Success)
                         {
                             FaxQueueData.FaxData = Zip.UnZipDataByte(ms.ToArray());
                         }
@@ -855,11 +855,11 @@ namespace ZALDETIA.RemoteDataAccess
                 // the second attempt left there.
                 ReturnCodes rc = SendReportEmailP(quoteID, subject, emailAddress, fromEmail, 
                                     emailMessage, reportName, reportOptionsXML, submittedByUserID, ref errorMessage);
-                if (rc == ReturnCodes.LOGINNEEDED)
+                if (rc == ReturnCodes.InvalidSessionID)
                 {
-                    // One login and one resend only. A second LOGINNEEDED is returned as it is.
+                    // One login and one resend only. A second InvalidSessionID is returned as it is.
                     rc = LoginUser();
-                    if (rc == ReturnCodes.SUCCESS)
+                    if (rc == ReturnCodes.Success)
                     {
                         rc = SendReportEmailP(quoteID, subject, emailAddress, fromEmail, 
                                     emailMessage, reportName, reportOptionsXML, submittedByUserID, ref errorMessage);

@@ -31,15 +31,15 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 List<ContactObject> contacts = new List<ContactObject>();
 
-                // Only UL_FAILURE, which is treated as an expired session, leads to a new login
+                // Only InvalidSessionID, which is treated as an expired session, leads to a new login
                 // and a second attempt. Any other failure returns the list as it stands. A second
                 // failure is not reported to the caller, who then gets an empty or partly filled
                 // list.
-                if (GetSchedulableUsersP(licenseID, ref contacts) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (GetSchedulableUsersP(licenseID, ref contacts) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     // The same list is passed to the retry. Contacts added by the first call stay
-                    // in it, but the first call only adds items when it returns SUCCESS, so a
-                    // UL_FAILURE attempt leaves the list empty.
+                    // in it, but the first call only adds items when it returns Success, so a
+                    // InvalidSessionID attempt leaves the list empty.
                     GetSchedulableUsersP(licenseID, ref contacts);
                 }
                 return contacts;
@@ -47,8 +47,8 @@ namespace ZALDETIA.RemoteDataAccess
         }
         /// <summary>
         /// Fills alContacts from the compressed XML that the secure service returns. It only adds
-        /// items when the call returns SUCCESS. If GetSecureServices fails, its own return code is
-        /// passed back unchanged, so a UL_FAILURE from it also leads to a re-login.
+        /// items when the call returns Success. If GetSecureServices fails, its own return code is
+        /// passed back unchanged, so an InvalidSessionID from it also leads to a re-login.
         /// </summary>
         private ReturnCodes GetSchedulableUsersP(int licenseID, ref List<ContactObject> alContacts)
         {
@@ -60,10 +60,10 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetSecureServices(out ss, out iBalRetCode, out eRet))
             {
                 // The service writes its result into sXmlStr by reference. Any code other than
-                // SUCCESS leaves the string unused.
+                // Success leaves the string unused.
                 eRet = ss.GetSchedulableUsers(ref sXmlStr, licenseID);
 
-                if (eRet == ReturnCodes.SUCCESS)
+                if (eRet == ReturnCodes.Success)
                 {
                     // Decompress the User pieces.
                     sXmlStr = DecompressData(sXmlStr);
@@ -107,8 +107,8 @@ namespace ZALDETIA.RemoteDataAccess
                 DataTable info = new DataTable();
 
                 // The table is passed again on retry, so rows that were read before the failure
-                // would stay. In practice the first attempt only reads rows on SUCCESS.
-                if (GetScheduleInfoForGroupByDateP(dtDate, iResourceGroupID, ref info) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                // would stay. In practice the first attempt only reads rows on Success.
+                if (GetScheduleInfoForGroupByDateP(dtDate, iResourceGroupID, ref info) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     GetScheduleInfoForGroupByDateP(dtDate, iResourceGroupID, ref info);
                 }
@@ -127,7 +127,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 eRet = ss.GetScheduleInfoForGroupByDate(ref sXmlStr, dtDate, iResourceGroupID);
 
-                if (eRet == ReturnCodes.SUCCESS)
+                if (eRet == ReturnCodes.Success)
                 {
                     // Decompress the Schedule pieces.
                     sXmlStr = DecompressData(sXmlStr);
@@ -149,7 +149,7 @@ namespace ZALDETIA.RemoteDataAccess
                                 stream.Position = 0;
                                 // Errors while reading, such as a missing schema or bad XML, are
                                 // swallowed. The caller then gets a table that is empty or partly
-                                // filled, while the method still returns SUCCESS.
+                                // filled, while the method still returns Success.
                                 info.ReadXml(stream);
                             }
                             catch { }
@@ -175,9 +175,9 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 DataSet data = new DataSet();
 
-                // On UL_FAILURE the program logs in once and asks again. The DataSet that was
+                // On InvalidSessionID the program logs in once and asks again. The DataSet that was
                 // already created is reused and filled on the second call.
-                if (GetTouchTimeDataP(licenseID, ref data) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (GetTouchTimeDataP(licenseID, ref data) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     GetTouchTimeDataP(licenseID, ref data);
                 }
@@ -195,7 +195,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 eRet = ss.GetTouchTimeDataSet(ref sXmlStr, licenseID);
 
-                if (eRet == ReturnCodes.SUCCESS)
+                if (eRet == ReturnCodes.Success)
                 {
                     // Decompress the Touch Time pieces.
                     sXmlStr = DecompressData(sXmlStr);
@@ -211,7 +211,7 @@ namespace ZALDETIA.RemoteDataAccess
                                 stream.Position = 0;
                                 // Any read error is ignored, just as in the schedule table case.
                                 // An unreadable result comes back as an empty DataSet with a
-                                // SUCCESS code.
+                                // Success code.
                                 data.ReadXml(stream);
                             }
                             catch { }
@@ -239,7 +239,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // table by reference.
                 data.TableName = "LineItemInfo";
 
-                if (GetTouchTimeInfoForQuoteP(Quote, ref data) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (GetTouchTimeInfoForQuoteP(Quote, ref data) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     GetTouchTimeInfoForQuoteP(Quote, ref data);
                 }
@@ -284,7 +284,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // Each call gets a new list, so dates from an earlier call never carry over.
                 List<DateTime> alDates = new List<DateTime>();
 
-                if (GetUnavailableDatesForResourceGroupP(resourceGroupID, recentOnly, ref alDates) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (GetUnavailableDatesForResourceGroupP(resourceGroupID, recentOnly, ref alDates) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     GetUnavailableDatesForResourceGroupP(resourceGroupID, recentOnly, ref alDates);
                 }
@@ -302,7 +302,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 eRet = ss.GetUnavailableDatesForResourceGroup(ref sXmlStr, resourceGroupID, recentOnly);
 
-                if (eRet == ReturnCodes.SUCCESS)
+                if (eRet == ReturnCodes.Success)
                 {
                     // Decompress the Date pieces.
                     sXmlStr = DecompressData(sXmlStr);
@@ -338,7 +338,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 List<DateTime> datesList = new List<DateTime>();
 
-                if (GetUnavailableDatesForUserP(userID, recentOnly, ref datesList) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (GetUnavailableDatesForUserP(userID, recentOnly, ref datesList) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     GetUnavailableDatesForUserP(userID, recentOnly, ref datesList);
                 }
@@ -360,7 +360,7 @@ namespace ZALDETIA.RemoteDataAccess
                 {
                     eRet = ss.GetUnavailableDatesForUser(ref sXmlStr, userID, recentOnly);
 
-                    if (eRet == ReturnCodes.SUCCESS)
+                    if (eRet == ReturnCodes.Success)
                     {
                         // Decompress the Date pieces
                         sXmlStr = DecompressData(sXmlStr);
@@ -397,7 +397,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 List<AppointmentObject> alAppts = new List<AppointmentObject>();
 
-                if (LoadAppointmentsForContactsP(alUsers, dtStartDate, dtEndDate, userContext, ref alAppts) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (LoadAppointmentsForContactsP(alUsers, dtStartDate, dtEndDate, userContext, ref alAppts) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     LoadAppointmentsForContactsP(alUsers, dtStartDate, dtEndDate, userContext, ref alAppts);
                 }
@@ -441,7 +441,7 @@ namespace ZALDETIA.RemoteDataAccess
                     // An empty alUsers still sends an empty Contacts element.
                     eRet = ss.LoadAppointmentsForContacts(ref sXmlStr, sb.ToString(), dtStartDate, dtEndDate, userContext);
 
-                    if (eRet == ReturnCodes.SUCCESS)
+                    if (eRet == ReturnCodes.Success)
                     {
                         // Decompress the Appointment pieces.
                         sXmlStr = DecompressData(sXmlStr);
@@ -476,7 +476,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 List<ResourceGroup> alGroups = new List<ResourceGroup>();
 
-                if (LoadResourceGroupsP(UserID, licenseID, ref alGroups) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (LoadResourceGroupsP(UserID, licenseID, ref alGroups) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     LoadResourceGroupsP(UserID, licenseID, ref alGroups);
                 }
@@ -494,7 +494,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 eRet = ss.LoadResourceGroups(ref sXmlStr, UserID, licenseID);
 
-                if (eRet == ReturnCodes.SUCCESS)
+                if (eRet == ReturnCodes.Success)
                 {
                     // Decompress the Group pieces.
                     sXmlStr = DecompressData(sXmlStr);
@@ -532,7 +532,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // value is what the caller gets back.
                 string id = oAppointment.Id;
 
-                if (SaveAppointmentP(oAppointment, UserContext, ref id) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (SaveAppointmentP(oAppointment, UserContext, ref id) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     SaveAppointmentP(oAppointment, UserContext, ref id);
                 }
@@ -565,9 +565,9 @@ namespace ZALDETIA.RemoteDataAccess
         {
             lock (this)
             {
-                // Save methods return nothing to the caller. A failure other than UL_FAILURE, or a
+                // Save methods return nothing to the caller. A failure other than InvalidSessionID, or a
                 // failed retry, cannot be seen from the outside.
-                if (SaveAppointmentCancellationReasonsP(reasons) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (SaveAppointmentCancellationReasonsP(reasons) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     SaveAppointmentCancellationReasonsP(reasons);
                 }
@@ -596,7 +596,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             lock (this)
             {
-                if (SaveResourceGroupP(group, licenseID) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (SaveResourceGroupP(group, licenseID) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     SaveResourceGroupP(group, licenseID);
                 }
@@ -624,7 +624,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             lock (this)
             {
-                if (SaveTouchTimeInfoForQuoteP(lineItemTouchTimes) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (SaveTouchTimeInfoForQuoteP(lineItemTouchTimes) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     SaveTouchTimeInfoForQuoteP(lineItemTouchTimes);
                 }
@@ -656,7 +656,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 List<int> touchTimeServiceRelationShips = new List<int>();
 
-                if (GetTouchTimeServiceRelationshipsP(problemID, componentID, ref touchTimeServiceRelationShips) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (GetTouchTimeServiceRelationshipsP(problemID, componentID, ref touchTimeServiceRelationShips) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     GetTouchTimeServiceRelationshipsP(problemID, componentID, ref touchTimeServiceRelationShips);
                 }
@@ -677,7 +677,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 eRet = qs.GetTouchTimeServiceRelationships(problemID, componentID, out sXmlStr);
 
-                if (eRet == ReturnCodes.SUCCESS)
+                if (eRet == ReturnCodes.Success)
                 {
                     // Decompress the Service pieces.
                     sXmlStr = DecompressData(sXmlStr);
@@ -704,7 +704,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 List<int> touchTimeProblemRelationships = new List<int>();
 
-                if (GetTouchTimeProblemRelationshipsP(serviceID, componentID, ref touchTimeProblemRelationships) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (GetTouchTimeProblemRelationshipsP(serviceID, componentID, ref touchTimeProblemRelationships) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     GetTouchTimeProblemRelationshipsP(serviceID, componentID, ref touchTimeProblemRelationships);
                 }
@@ -723,7 +723,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 eRet = qs.GetTouchTimeProblemRelationships(serviceID, componentID, out sXmlStr);
 
-                if (eRet == ReturnCodes.SUCCESS)
+                if (eRet == ReturnCodes.Success)
                 {
                     // Decompress the Problem pieces.
                     sXmlStr = DecompressData(sXmlStr);
@@ -748,7 +748,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 List<int> touchTimeComponentRelationships = new List<int>();
 
-                if (GetTouchTimeComponentRelationshipsP(serviceID, problemID, ref touchTimeComponentRelationships) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (GetTouchTimeComponentRelationshipsP(serviceID, problemID, ref touchTimeComponentRelationships) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     GetTouchTimeComponentRelationshipsP(serviceID, problemID, ref touchTimeComponentRelationships);
                 }
@@ -767,7 +767,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 eRet = qs.GetTouchTimeComponentRelationships(serviceID, problemID, out sXmlStr);
 
-                if (eRet == ReturnCodes.SUCCESS)
+                if (eRet == ReturnCodes.Success)
                 {
                     // Decompress the Component pieces.
                     sXmlStr = DecompressData(sXmlStr);
@@ -789,7 +789,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             lock (this)
             {
-                if (SaveUnavailableDatesForResourceGroupP(resourceGroupID, modifiedDateTimes) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (SaveUnavailableDatesForResourceGroupP(resourceGroupID, modifiedDateTimes) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     SaveUnavailableDatesForResourceGroupP(resourceGroupID, modifiedDateTimes);
                 }
@@ -820,7 +820,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             lock (this)
             {
-                if (SaveUnavailableDatesForUserP(userID, modifiedDateTimes) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (SaveUnavailableDatesForUserP(userID, modifiedDateTimes) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     SaveUnavailableDatesForUserP(userID, modifiedDateTimes);
                 }
@@ -849,7 +849,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             lock (this)
             {
-                if (SaveUserContactTypeP(userID, type) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (SaveUserContactTypeP(userID, type) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     SaveUserContactTypeP(userID, type);
                 }
@@ -877,7 +877,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             lock (this)
             {
-                if (SaveUsersP(dtUsers) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (SaveUsersP(dtUsers) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     SaveUsersP(dtUsers);
                 }
@@ -905,7 +905,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             lock (this)
             {
-                if (UpdateLineItemDescriptionsP(lineItems) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (UpdateLineItemDescriptionsP(lineItems) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     UpdateLineItemDescriptionsP(lineItems);
                 }
@@ -949,7 +949,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             lock (this)
             {
-                if (UpdatePlannedShipDatesP(quoteID) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (UpdatePlannedShipDatesP(quoteID) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     UpdatePlannedShipDatesP(quoteID);
                 }
@@ -968,7 +968,7 @@ namespace ZALDETIA.RemoteDataAccess
             return eRet;
         }
         /// <summary>
-        /// This overload does not go through the UL_FAILURE check or the re-login. It ignores the
+        /// This overload does not go through the InvalidSessionID check or the re-login. It ignores the
         /// service's return code, so an expired session makes the update fail without any error.
         /// </summary>
         public void UpdatePlannedShipDates(Guid QuoteID, DateTime Date)
@@ -995,7 +995,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             lock (this)
             {
-                if (UpdateQuoteToScheduledStatusP(oQuote) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (UpdateQuoteToScheduledStatusP(oQuote) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     UpdateQuoteToScheduledStatusP(oQuote);
                 }
@@ -1026,11 +1026,11 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 DataTable dt = new DataTable();
 
-                if (GetLineItemInstallationChargesForQuoteP(QuoteID, userContext, ref dt) == ReturnCodes.UL_FAILURE && LoginUser() == ReturnCodes.LOGIN_SUCCESS)
+                if (GetLineItemInstallationChargesForQuoteP(QuoteID, userContext, ref dt) == ReturnCodes.InvalidSessionID && LoginUser() == ReturnCodes.Success)
                 {
                     GetLineItemInstallationChargesForQuoteP(QuoteID, userContext, ref dt);
                 }
-                // The table is filled by GetLineItemInstallationChargesForQuoteP. On UL_FAILURE
+                // The table is filled by GetLineItemInstallationChargesForQuoteP. On InvalidSessionID
                 // there is one login and one retry, and then whatever the table holds is returned.
                 return dt;
             }

@@ -168,10 +168,10 @@ namespace ZALDETIA.RemoteDataAccess
         public DataTable GetSchedulableHeldItemsForQuote(Guid gQuoteID)
         {
             DataTable oData;
-            // InvalidMethodCall is taken to mean the session has expired. The && short-circuits,
+            // InvalidSessionID is taken to mean the session has expired. The && short-circuits,
             // so LoginUser runs only on that code, and the call is retried once only if login
             // succeeds. The retry's return code is dropped, so the caller sees only the table.
-            if (this.GetSchedulableHeldItemsForQuoteP(gQuoteID, out oData) == WeltaRia.WebCommon.ReturnCodes.InvalidMethodCall && this.LoginUser() == WeltaRia.WebCommon.ReturnCodes.Success)
+            if (this.GetSchedulableHeldItemsForQuoteP(gQuoteID, out oData) == WeltaRia.WebCommon.ReturnCodes.InvalidSessionID && this.LoginUser() == WeltaRia.WebCommon.ReturnCodes.Success)
                 this.GetSchedulableHeldItemsForQuoteP(gQuoteID, out oData);
             return oData;
         }
@@ -200,7 +200,7 @@ namespace ZALDETIA.RemoteDataAccess
         }
         public void UpdateSchedulableHeldItemsForQuote(DataTable oData)
         {
-            if (this.UpdateSchedulableHeldItemsForQuoteP(oData) == WeltaRia.WebCommon.ReturnCodes.InvalidMethodCall && this.LoginUser() == WeltaRia.WebCommon.ReturnCodes.Success)
+            if (this.UpdateSchedulableHeldItemsForQuoteP(oData) == WeltaRia.WebCommon.ReturnCodes.InvalidSessionID && this.LoginUser() == WeltaRia.WebCommon.ReturnCodes.Success)
                 this.UpdateSchedulableHeldItemsForQuoteP(oData);
         }
         private WeltaRia.WebCommon.ReturnCodes UpdateSchedulableHeldItemsForQuoteP(DataTable oData)
@@ -222,7 +222,7 @@ namespace ZALDETIA.RemoteDataAccess
         }
         public void CompleteAppointment(AppointmentObject oAppointment, int UserContext)
         {
-            if (this.CompleteAppointmentP(oAppointment, UserContext) == WeltaRia.WebCommon.ReturnCodes.InvalidMethodCall && this.LoginUser() == WeltaRia.WebCommon.ReturnCodes.Success)
+            if (this.CompleteAppointmentP(oAppointment, UserContext) == WeltaRia.WebCommon.ReturnCodes.InvalidSessionID && this.LoginUser() == WeltaRia.WebCommon.ReturnCodes.Success)
                 this.CompleteAppointmentP(oAppointment, UserContext);
         }
         private WeltaRia.WebCommon.ReturnCodes CompleteAppointmentP(AppointmentObject oAppointment, int UserContext)
@@ -245,7 +245,7 @@ namespace ZALDETIA.RemoteDataAccess
             // login failure code when logging in again fails.
             WeltaRia.WebCommon.ReturnCodes rc
                 = this.GetClientSearchResultsP(oCSO, clients);
-            if (rc == WeltaRia.WebCommon.ReturnCodes.InvalidMethodCall)
+            if (rc == WeltaRia.WebCommon.ReturnCodes.InvalidSessionID)
             {
                 rc = this.LoginUser();
                 if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
@@ -289,7 +289,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes SaveFavorite(Favorite favorite)
         {
             ReturnCodes rc = this.SaveFavoriteP(favorite);
-            if (rc == ReturnCodes.InvalidMethodCall)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = this.LoginUser();
                 if (rc == ReturnCodes.Success)
@@ -332,7 +332,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             WeltaRia.WebCommon.ReturnCodes rc = this.GetUserFavoriteP(favoriteID,
                 outputFavorites, loadUnitConfiguration);
-            if (rc == WeltaRia.WebCommon.ReturnCodes.InvalidMethodCall)
+            if (rc == WeltaRia.WebCommon.ReturnCodes.InvalidSessionID)
             {
                 rc = this.LoginUser();
                 if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
@@ -378,7 +378,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             WeltaRia.WebCommon.ReturnCodes rc = this.GetAllUserFavoritesP(userID,
                 outputFavorites, loadUnitConfiguration);
-            if (rc == WeltaRia.WebCommon.ReturnCodes.InvalidMethodCall)
+            if (rc == WeltaRia.WebCommon.ReturnCodes.InvalidSessionID)
             {
                 rc = this.LoginUser();
                 if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
@@ -421,7 +421,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes GetUserFavoriteCount(Guid userID, ref int count)
         {
             ReturnCodes rc = this.GetUserFavoriteCountP(userID, ref count);
-            if (rc == ReturnCodes.InvalidMethodCall)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = this.LoginUser();
                 if (rc == ReturnCodes.Success)
@@ -493,7 +493,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes DeleteFavorite(int favoriteID, Guid userID)
         {
             ReturnCodes rc = this.DeleteFavoriteP(favoriteID, userID);
-            if (rc == ReturnCodes.InvalidMethodCall)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = this.LoginUser();
                 if (rc == ReturnCodes.Success)
@@ -505,7 +505,7 @@ namespace ZALDETIA.RemoteDataAccess
             ref bool isFavoriteNameUnique)
         {
             ReturnCodes rc = this.IsFavoriteNameUniqueP(userID, favoriteName, ref isFavoriteNameUnique);
-            if (rc == ReturnCodes.InvalidMethodCall)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = this.LoginUser();
                 if (rc == ReturnCodes.Success)
@@ -554,7 +554,7 @@ namespace ZALDETIA.RemoteDataAccess
             Favorites outputFavorites)
         {
             ReturnCodes rc = this.GetUserSyncFavoritesP(InputFavorites, userID, outputFavorites);
-            if (rc == ReturnCodes.InvalidMethodCall)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = this.LoginUser();
                 if (rc == ReturnCodes.Success)
@@ -600,7 +600,7 @@ namespace ZALDETIA.RemoteDataAccess
 
         public void CancelAppointment(AppointmentObject oAppointment, int UserContext)
         {
-            if (this.CancelAppointmentP(oAppointment, UserContext) == WeltaRia.WebCommon.ReturnCodes.InvalidMethodCall && this.LoginUser() == WeltaRia.WebCommon.ReturnCodes.Success)
+            if (this.CancelAppointmentP(oAppointment, UserContext) == WeltaRia.WebCommon.ReturnCodes.InvalidSessionID && this.LoginUser() == WeltaRia.WebCommon.ReturnCodes.Success)
                 this.CancelAppointmentP(oAppointment, UserContext);
         }
 
@@ -620,7 +620,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             // Retried once after a fresh login when the session has expired. The final return code
             // is discarded.
-            if (this.SaveQuoteNotesP(quoteID, quoteNotes) == WeltaRia.WebCommon.ReturnCodes.InvalidMethodCall && this.LoginUser() == WeltaRia.WebCommon.ReturnCodes.Success)
+            if (this.SaveQuoteNotesP(quoteID, quoteNotes) == WeltaRia.WebCommon.ReturnCodes.InvalidSessionID && this.LoginUser() == WeltaRia.WebCommon.ReturnCodes.Success)
                 this.SaveQuoteNotesP(quoteID, quoteNotes);
         }
 
@@ -643,7 +643,7 @@ namespace ZALDETIA.RemoteDataAccess
             // The table is named before filling, and the same instance is passed to the retry. A
             // failed first attempt reads nothing into it, so the retry starts from an empty table.
             DataTable info = new DataTable("QuoteInfo");
-            if (this.GetResourceSchedulingSearchResultInfoForQuoteP(quoteID, ref info) == WeltaRia.WebCommon.ReturnCodes.InvalidMethodCall
+            if (this.GetResourceSchedulingSearchResultInfoForQuoteP(quoteID, ref info) == WeltaRia.WebCommon.ReturnCodes.InvalidSessionID
                 && this.LoginUser() == WeltaRia.WebCommon.ReturnCodes.Success)
                 this.GetResourceSchedulingSearchResultInfoForQuoteP(quoteID, ref info);
             return info;
@@ -711,7 +711,7 @@ namespace ZALDETIA.RemoteDataAccess
                 bool ClientGroupIntegration = false;
                 // The flag is initialised to false, so false is returned whenever neither attempt
                 // reaches the service.
-                if (this.GetClientGroupsIntegrationP(ClientID, ref ClientGroupIntegration) == WeltaRia.WebCommon.ReturnCodes.InvalidMethodCall && this.LoginUser() == WeltaRia.WebCommon.ReturnCodes.Success)
+                if (this.GetClientGroupsIntegrationP(ClientID, ref ClientGroupIntegration) == WeltaRia.WebCommon.ReturnCodes.InvalidSessionID && this.LoginUser() == WeltaRia.WebCommon.ReturnCodes.Success)
                     this.GetClientGroupsIntegrationP(ClientID, ref ClientGroupIntegration);
                 return ClientGroupIntegration;
             }
@@ -732,7 +732,7 @@ namespace ZALDETIA.RemoteDataAccess
         public WeltaRia.WebCommon.ReturnCodes GetAllCenterpointViews(ref CenterpointViewDBList centerpointViews)
         {
             WeltaRia.WebCommon.ReturnCodes rc = GetAllCenterpointViewsP(ref centerpointViews);
-            if (rc == WeltaRia.WebCommon.ReturnCodes.InvalidMethodCall)
+            if (rc == WeltaRia.WebCommon.ReturnCodes.InvalidSessionID)
             {
                 rc = this.LoginUser();
                 if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
@@ -764,7 +764,7 @@ namespace ZALDETIA.RemoteDataAccess
         public WeltaRia.WebCommon.ReturnCodes GetTouchTime(int ID, ref TouchTime touchTime)
         {
             WeltaRia.WebCommon.ReturnCodes rc = GetTouchTimeP(ID, ref touchTime);
-            if (rc == WeltaRia.WebCommon.ReturnCodes.InvalidMethodCall)
+            if (rc == WeltaRia.WebCommon.ReturnCodes.InvalidSessionID)
             {
                 rc = this.LoginUser();
                 if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
@@ -794,7 +794,7 @@ namespace ZALDETIA.RemoteDataAccess
         public WeltaRia.WebCommon.ReturnCodes GetAllTouchTimes(int licenseID, ref TouchTimeList alTouchTimes)
         {
             WeltaRia.WebCommon.ReturnCodes rc = GetAllTouchTimesP(licenseID, ref alTouchTimes);
-            if (rc == WeltaRia.WebCommon.ReturnCodes.InvalidMethodCall)
+            if (rc == WeltaRia.WebCommon.ReturnCodes.InvalidSessionID)
             {
                 rc = this.LoginUser();
                 if (rc == WeltaRia.WebCommon.ReturnCodes.Success)

@@ -33,11 +33,11 @@ namespace ZALDETIA.RemoteDataAccess
          // Only a server timeout leads to a new login and a retry. Any other code, success
          // included, is returned as it is. The retry happens at most once, so a second timeout
          // reaches the caller.
-         if (rc == ReturnCodes.SERVERTIMEOUT)
+         if (rc == ReturnCodes.NetworkProblems)
          {
-            // If the login fails, the caller gets the login's return code, not SERVERTIMEOUT.
+            // If the login fails, the caller gets the login's return code, not NetworkProblems.
             rc = this.LoginUser();
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                // id is passed by ref, so the retry sends whatever value the first attempt left in
                // it.
@@ -77,10 +77,10 @@ namespace ZALDETIA.RemoteDataAccess
          // once only if that login succeeds.
          ReturnCodes rc = DeleteTouchTimeP(eContext, ID);
 
-         if (rc == ReturnCodes.SERVERTIMEOUT)
+         if (rc == ReturnCodes.NetworkProblems)
          {
             rc = this.LoginUser();
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                rc = DeleteTouchTimeP(eContext, ID);
             }
@@ -114,10 +114,10 @@ namespace ZALDETIA.RemoteDataAccess
          // On any failure data is left as the caller passed it. It is only replaced once a call
          // succeeds.
          ReturnCodes rc = GetTouchTimeDataP(ID, eContext, ref data);
-         if (rc == ReturnCodes.SERVERTIMEOUT)
+         if (rc == ReturnCodes.NetworkProblems)
          {
             rc = this.LoginUser();
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                rc = GetTouchTimeDataP(ID, eContext, ref data);
             }
@@ -134,7 +134,7 @@ namespace ZALDETIA.RemoteDataAccess
          {
             string serialization = String.Empty;
             rc = secureSvc.GetTouchTimeData(ID, (int)eContext, ref serialization);
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                // A new object is created before loading, so a successful call never merges into
                // the caller's previous instance.
@@ -159,10 +159,10 @@ namespace ZALDETIA.RemoteDataAccess
          // alData keeps the caller's value unless one of the attempts succeeds.
          ReturnCodes rc = GetAllTouchTimeDataP(eContext, licenseID, ref alData);
 
-         if (rc == ReturnCodes.SERVERTIMEOUT)
+         if (rc == ReturnCodes.NetworkProblems)
          {
             rc = this.LoginUser();
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                rc = GetAllTouchTimeDataP(eContext, licenseID, ref alData);
             }
@@ -179,9 +179,9 @@ namespace ZALDETIA.RemoteDataAccess
          {
             string serialization = String.Empty;
             rc = secureSvc.GetAllTouchTimeData((int)eContext, licenseID, ref serialization);
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
-               // The list is replaced only on SUCCESS. After a failure the caller still holds its
+               // The list is replaced only on Success. After a failure the caller still holds its
                // old list, which may be null.
                alData = new CommonLibrary.TouchTimeDataList();
                alData.LoadSerialization(DecompressData(serialization));
@@ -210,10 +210,10 @@ namespace ZALDETIA.RemoteDataAccess
 
          // id is shared between the two attempts. If the first attempt already assigned an ID
          // before timing out, the retry sends that ID rather than the original value.
-         if (rc == ReturnCodes.SERVERTIMEOUT)
+         if (rc == ReturnCodes.NetworkProblems)
          {
             rc = this.LoginUser();
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                rc = UpdateTouchTimeDataP(eContext, ref id, code, name, description, licenseID);
             }
@@ -244,14 +244,14 @@ namespace ZALDETIA.RemoteDataAccess
       /// <returns>The ReturnCode from the service</returns>
       public ReturnCodes TouchTimeInUse(CommonLibrary.TouchTimesContext eContext, int ID, ref bool inUse)
       {
-         // inUse is only meaningful when SUCCESS is returned. On failure it keeps whatever value
+         // inUse is only meaningful when Success is returned. On failure it keeps whatever value
          // the caller passed in.
          ReturnCodes rc = TouchTimeInUseP(eContext, ID, ref inUse);
 
-         if (rc == ReturnCodes.SERVERTIMEOUT)
+         if (rc == ReturnCodes.NetworkProblems)
          {
             rc = this.LoginUser();
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                rc = TouchTimeInUseP(eContext, ID, ref inUse);
             }
@@ -282,13 +282,13 @@ namespace ZALDETIA.RemoteDataAccess
       /// <returns>The ReturnCode from the service</returns>
       public ReturnCodes TouchTimeDataInUse(int componentID, int serviceID, int problemID, ref bool inUse)
       {
-         // As with TouchTimeInUse, inUse is only meaningful when SUCCESS is returned.
+         // As with TouchTimeInUse, inUse is only meaningful when Success is returned.
          ReturnCodes rc = TouchTimeDataInUseP(componentID, serviceID, problemID, ref inUse);
 
-         if (rc == ReturnCodes.SERVERTIMEOUT)
+         if (rc == ReturnCodes.NetworkProblems)
          {
             rc = this.LoginUser();
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                rc = TouchTimeDataInUseP(componentID, serviceID, problemID, ref inUse);
             }
@@ -324,10 +324,10 @@ namespace ZALDETIA.RemoteDataAccess
          // alRelationships is replaced only when an attempt succeeds.
          ReturnCodes rc = GetTouchTimeRelationshipsP(ComponentID, ServiceID, ProblemID, TouchTimeID, ref alRelationships);
 
-         if (rc == ReturnCodes.SERVERTIMEOUT)
+         if (rc == ReturnCodes.NetworkProblems)
          {
             rc = this.LoginUser();
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                rc = GetTouchTimeRelationshipsP(ComponentID, ServiceID, ProblemID, TouchTimeID, ref alRelationships);
             }
@@ -348,7 +348,7 @@ namespace ZALDETIA.RemoteDataAccess
             string serialization = String.Empty;
             rc = secureSvc.GetTouchTimeRelationships(ComponentID, ServiceID, ProblemID, TouchTimeID, ref serialization);
 
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                // A new list is built on success, so the caller's earlier list object is never
                // modified.
@@ -373,10 +373,10 @@ namespace ZALDETIA.RemoteDataAccess
          // Only a server timeout leads to a new login and a single retry of the update.
          ReturnCodes rc = UpdateTouchTimeRelationshipP(componentID, serviceID, problemID, touchTimeID);
 
-         if (rc == ReturnCodes.SERVERTIMEOUT)
+         if (rc == ReturnCodes.NetworkProblems)
          {
             rc = this.LoginUser();
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                rc = UpdateTouchTimeRelationshipP(componentID, serviceID, problemID, touchTimeID);
             }
@@ -413,10 +413,10 @@ namespace ZALDETIA.RemoteDataAccess
          // Only a server timeout leads to a new login and a single retry of the delete.
          ReturnCodes rc = DeleteTouchTimeRelationshipsP(ComponentID, ServiceID, ProblemID, TouchTimeID);
 
-         if (rc == ReturnCodes.SERVERTIMEOUT)
+         if (rc == ReturnCodes.NetworkProblems)
          {
             rc = this.LoginUser();
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                rc = DeleteTouchTimeRelationshipsP(ComponentID, ServiceID, ProblemID, TouchTimeID);
             }
@@ -453,10 +453,10 @@ namespace ZALDETIA.RemoteDataAccess
          // A null CrewSize or RateType is passed straight through to the service as null.
          ReturnCodes rc = GetTouchTimePricingP(CrewSize, RateType, licenseID, ref alPricing);
 
-         if (rc == ReturnCodes.SERVERTIMEOUT)
+         if (rc == ReturnCodes.NetworkProblems)
          {
             rc = this.LoginUser();
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                rc = GetTouchTimePricingP(CrewSize, RateType, licenseID, ref alPricing);
             }
@@ -475,9 +475,9 @@ namespace ZALDETIA.RemoteDataAccess
          {
             string serialization = String.Empty;
             rc = secureSvc.GetTouchTimePricing(CrewSize, RateType, licenseID, ref serialization);
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
-               // The list is replaced only on SUCCESS. On failure the caller's list is left
+               // The list is replaced only on Success. On failure the caller's list is left
                // untouched.
                alPricing = new CommonLibrary.TouchTimePricingList();
                alPricing.LoadSerialization(DecompressData(serialization));
@@ -496,10 +496,10 @@ namespace ZALDETIA.RemoteDataAccess
          // Only a server timeout leads to a new login and a single retry.
          ReturnCodes rc = UpdateTouchTimePricingP(tTPricing, licenseID);
 
-         if (rc == ReturnCodes.SERVERTIMEOUT)
+         if (rc == ReturnCodes.NetworkProblems)
          {
             rc = this.LoginUser();
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                rc = UpdateTouchTimePricingP(tTPricing, licenseID);
             }
@@ -535,10 +535,10 @@ namespace ZALDETIA.RemoteDataAccess
          // A null crew size or rate type is forwarded unchanged.
          ReturnCodes rc = DeleteTouchTimePricingP(CrewSize, RateType, licenseID);
 
-         if (rc == ReturnCodes.SERVERTIMEOUT)
+         if (rc == ReturnCodes.NetworkProblems)
          {
             rc = this.LoginUser();
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                rc = DeleteTouchTimePricingP(CrewSize, RateType, licenseID);
             }
@@ -574,10 +574,10 @@ namespace ZALDETIA.RemoteDataAccess
          // alRelationships is replaced only when an attempt succeeds.
          ReturnCodes rc = GetAllTouchTimeRelationshipsP(licenseID, ref alRelationships);
 
-         if (rc == ReturnCodes.SERVERTIMEOUT)
+         if (rc == ReturnCodes.NetworkProblems)
          {
             rc = this.LoginUser();
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                rc = GetAllTouchTimeRelationshipsP(licenseID, ref alRelationships);
             }
@@ -596,7 +596,7 @@ namespace ZALDETIA.RemoteDataAccess
             string serialization = String.Empty;
             rc = secureSvc.GetAllTouchTimeRelationships(licenseID, ref serialization);
 
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                // The list is rebuilt on success. After a failure the caller's list is kept.
                alRelationships = new CommonLibrary.TouchTimeRelationshipList();
@@ -619,10 +619,10 @@ namespace ZALDETIA.RemoteDataAccess
             // Only a server timeout leads to a new login and a single retry.
             ReturnCodes rc = GetTemplateInfoP(templateID, ref oTemplateInfo);
 
-            if (rc == ReturnCodes.SERVERTIMEOUT)
+            if (rc == ReturnCodes.NetworkProblems)
             {
                 rc = this.LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetTemplateInfoP(templateID, ref oTemplateInfo);
                 }
@@ -644,9 +644,9 @@ namespace ZALDETIA.RemoteDataAccess
                 oTemplateInfo = new CommonLibrary.TemplateInfo();
                 String serialize = "";
                 rc = (ReturnCodes)secureSvc.GetTemplateInfo(templateID, ref serialize);
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
-                    // The template arrives compressed and is only loaded on SUCCESS.
+                    // The template arrives compressed and is only loaded on Success.
                     oTemplateInfo.LoadSerialization(DecompressData(serialize));
                 }
             }
@@ -665,10 +665,10 @@ namespace ZALDETIA.RemoteDataAccess
             // iPaymentID is always assigned, even when the service cannot be reached.
             ReturnCodes rc = SaveQuotePaymentP(gQuoteID, oPayment, out iPaymentID);
 
-            if (rc == ReturnCodes.SERVERTIMEOUT)
+            if (rc == ReturnCodes.NetworkProblems)
             {
                 rc = this.LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = SaveQuotePaymentP(gQuoteID, oPayment, out iPaymentID);
                 }
@@ -711,13 +711,13 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes GetUsersCorrespondingTo(Guid UserID, bool Manufacturer, out UserDataMgtList Users)
         {            
             // This initial value is overwritten straight away by the call below.
-            ReturnCodes rc = ReturnCodes.UNKNOWN_ERROR;
+            ReturnCodes rc = ReturnCodes.SystemError;
             rc = GetUsersCorrespondingToP(UserID, Manufacturer, out Users);
 
-            if (rc == ReturnCodes.SERVERTIMEOUT)
+            if (rc == ReturnCodes.NetworkProblems)
             {
                 rc = this.LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetUsersCorrespondingToP(UserID, Manufacturer, out Users);
                 }
@@ -742,7 +742,7 @@ namespace ZALDETIA.RemoteDataAccess
        	private ReturnCodes GetUsersCorrespondingToP(Guid UserID, bool Manufacturer, out UserDataMgtList Users)
 	    {
             // This value is replaced by the out rc of GetQuoteService.
-            ReturnCodes rc = ReturnCodes.UNKNOWN_ERROR;
+            ReturnCodes rc = ReturnCodes.SystemError;
             // Users starts as a list that will hold the single request entry. If the service
             // returns nothing, the caller gets back this one-entry list holding the requested user
             // instead of the results.
@@ -768,7 +768,7 @@ namespace ZALDETIA.RemoteDataAccess
                 {
                     // The reply is loaded as a whole new list, replacing the request list.
                     Users = TheUser.LoadSerialization(serializedUser);
-                    rc = ReturnCodes.SUCCESS;
+                    rc = ReturnCodes.Success;
                 }
             }            
             return rc;
@@ -786,13 +786,13 @@ namespace ZALDETIA.RemoteDataAccess
             bool searchArchive, out byte[] binarySearchResults, QuoteSearchContext searchContext)
         {
             // This initial value is overwritten straight away by the call below.
-            ReturnCodes rc = ReturnCodes.UNKNOWN_ERROR;
+            ReturnCodes rc = ReturnCodes.SystemError;
             rc = DoAdvanceSearchBinary2P(searchFieldCollection, userID, searchArchive, out binarySearchResults, searchContext);
 
-            if (rc == ReturnCodes.SERVERTIMEOUT)
+            if (rc == ReturnCodes.NetworkProblems)
             {
                 rc = this.LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = DoAdvanceSearchBinary2P(searchFieldCollection, userID, searchArchive, out binarySearchResults, searchContext);
                 }
@@ -813,7 +813,7 @@ namespace ZALDETIA.RemoteDataAccess
             bool searchArchive, out byte[] binarySearchResults, QuoteSearchContext searchContext)
         {
             // This value is replaced by the out rc of GetQuoteService.
-            ReturnCodes rc = ReturnCodes.UNKNOWN_ERROR;
+            ReturnCodes rc = ReturnCodes.SystemError;
             // An empty array, not null, is returned when the quote service cannot be obtained.
             binarySearchResults = new byte[0];
             sQuote.QuoteService QuoteSvc;
@@ -830,9 +830,9 @@ namespace ZALDETIA.RemoteDataAccess
                     // user and the archive flag reach the service.
                     byte[] arySearchFccSerialization = searchFieldCollection.GetBinarySerialization();
                     binarySearchResults = QuoteSvc.DoAdvanceSearchBinary2(arySearchFccSerialization, userID, searchArchive);
-                    // SUCCESS is set whenever the service call returns. The result bytes
+                    // Success is set whenever the service call returns. The result bytes
                     // themselves are not checked.
-                    rc = ReturnCodes.SUCCESS;
+                    rc = ReturnCodes.Success;
                 }
                 else
                 {
@@ -841,7 +841,7 @@ namespace ZALDETIA.RemoteDataAccess
                     DoAdvancedSearchInput oInput = new DoAdvancedSearchInput(searchFieldCollection.GetSerialization(), userID, searchArchive, searchContext);
 
                     binarySearchResults = QuoteSvc.DoAdvanceSearchWithParams(oInput.GetSerialization());
-                    rc = ReturnCodes.SUCCESS;
+                    rc = ReturnCodes.Success;
                 }
                 
             }
@@ -859,13 +859,13 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes GetQuotePaymentsToRefundForClient(Guid clientID, out CommonLibrary.QuotePaymentList quotePayments)
         {
             // This initial value is overwritten straight away by the call below.
-            ReturnCodes rc = ReturnCodes.UNKNOWN_ERROR;
+            ReturnCodes rc = ReturnCodes.SystemError;
             rc = GetQuotePaymentsToRefundForClientP(clientID, out quotePayments);
 
-            if (rc == ReturnCodes.SERVERTIMEOUT)
+            if (rc == ReturnCodes.NetworkProblems)
             {
                 rc = this.LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetQuotePaymentsToRefundForClientP(clientID, out quotePayments);
                 }
@@ -876,7 +876,7 @@ namespace ZALDETIA.RemoteDataAccess
 
         private ReturnCodes GetQuotePaymentsToRefundForClientP(Guid clientID, out CommonLibrary.QuotePaymentList quotePayments)
         {
-            ReturnCodes rc = ReturnCodes.UNKNOWN_ERROR;
+            ReturnCodes rc = ReturnCodes.SystemError;
 
             // The list is created before the call, so the caller always gets a list that is never
             // null. It stays empty on failure or when the reply is empty.
@@ -889,8 +889,8 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetQuoteService(out QuoteSvc, out iSvcVerNo, out rc, null))
             {
                 rc = QuoteSvc.GetQuotePaymentsToRefund(clientID, out serializedQuotePayments);
-                // An empty reply with SUCCESS is returned as SUCCESS with an empty list.
-                if (rc == ReturnCodes.SUCCESS && !string.IsNullOrEmpty(serializedQuotePayments))
+                // An empty reply with Success is returned as Success with an empty list.
+                if (rc == ReturnCodes.Success && !string.IsNullOrEmpty(serializedQuotePayments))
                 {
                     quotePayments.LoadSerialization(serializedQuotePayments);
                 }
@@ -910,10 +910,10 @@ namespace ZALDETIA.RemoteDataAccess
             // Only a server timeout leads to a new login and a single retry.
             ReturnCodes rc = GetQBMSConnectionTicketForClientP(gClientID, out sConnectionTicket);
 
-            if (rc == ReturnCodes.SERVERTIMEOUT)
+            if (rc == ReturnCodes.NetworkProblems)
             {
                 rc = this.LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = GetQBMSConnectionTicketForClientP(gClientID, out sConnectionTicket);
                 }
@@ -956,10 +956,10 @@ namespace ZALDETIA.RemoteDataAccess
             bool bHasTemplate = false;
             ReturnCodes rc = HasTemplatesP(gClientID, out bHasTemplate);
 
-            if (rc == ReturnCodes.SERVERTIMEOUT)
+            if (rc == ReturnCodes.NetworkProblems)
             {
                 rc = this.LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = HasTemplatesP(gClientID, out bHasTemplate);
                 }
@@ -997,10 +997,10 @@ namespace ZALDETIA.RemoteDataAccess
             // service to reset the password a second time for the same user and email.
             ReturnCodes rc = ResetPasswordP(sUser, sEmail);
 
-            if (rc == ReturnCodes.SERVERTIMEOUT)
+            if (rc == ReturnCodes.NetworkProblems)
             {
                 rc = this.LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     rc = ResetPasswordP(sUser, sEmail);
                 }
@@ -1061,10 +1061,10 @@ namespace ZALDETIA.RemoteDataAccess
          ReturnCodes rc = PerformContactSearchP(search, currentPage, contactsPerPage, orderBy, ascending,
                                                 ref maxPage, out results);
 
-         if (rc == ReturnCodes.SERVERTIMEOUT)
+         if (rc == ReturnCodes.NetworkProblems)
          {
             rc = this.LoginUser();
-            if (rc == ReturnCodes.SUCCESS)
+            if (rc == ReturnCodes.Success)
             {
                rc = PerformContactSearchP(search, currentPage, contactsPerPage, orderBy, ascending, ref maxPage, out results);
             }

@@ -111,10 +111,10 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes GetContact(Guid contactID, out ClientsStruct contact)
         {
             // Every public method below follows the same pattern. It tries once, and on
-            // InvalidSession it logs in once and retries a single time. A failed login returns the
-            // login's code instead of InvalidSession.
+            // InvalidSessionID it logs in once and retries a single time. A failed login returns the
+            // login's code instead of InvalidSessionID.
             ReturnCodes result = GetContactP(contactID, out contact);
-            if (result == ReturnCodes.InvalidSession)
+            if (result == ReturnCodes.InvalidSessionID)
             {
                 result = LoginUser();
                 if (result == ReturnCodes.Success)
@@ -155,7 +155,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes AddContact(ClientsStruct oCD, Guid userID)
         {
             ReturnCodes result = AddContactP(oCD, userID);
-            if (result == ReturnCodes.InvalidSession)
+            if (result == ReturnCodes.InvalidSessionID)
             {
                 result = LoginUser();
                 if (result == ReturnCodes.Success)
@@ -187,7 +187,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes DeleteContact(Guid contactID)
         {
             ReturnCodes result = DeleteContactP(contactID);
-            if (result == ReturnCodes.InvalidSession)
+            if (result == ReturnCodes.InvalidSessionID)
             {
                 result = LoginUser();
                 if (result == ReturnCodes.Success)
@@ -219,7 +219,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes GetContactLastUpdated(Guid contactID, out DateTime lastUpdated)
         {
             ReturnCodes result = GetContactLastUpdatedP(contactID, out lastUpdated);
-            if (result == ReturnCodes.InvalidSession)
+            if (result == ReturnCodes.InvalidSessionID)
             {
                 result = LoginUser();
                 if (result == ReturnCodes.Success)
@@ -254,7 +254,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes GetLoginSynchronizationCategories(bool IsExternalUser, bool IsClientSync, bool IsOnlyClientSync, PKVendor vendor, out LoginSynchronizationCategories CategoriesToSynchronize)
         {
             ReturnCodes result = GetLoginSynchronizationCategoriesP(IsExternalUser, IsClientSync, IsOnlyClientSync, vendor, out CategoriesToSynchronize);
-            if (result == ReturnCodes.InvalidSession)
+            if (result == ReturnCodes.InvalidSessionID)
             {
                 result = LoginUser();
                 if (result == ReturnCodes.Success)
@@ -293,7 +293,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes GetSystemMarginSettings(out double dMinPct, out double dMaxPct, out double dMinAmt, out double dMaxAmt)
         {
             ReturnCodes result = GetSystemMarginSettingsP(out dMinPct, out dMaxPct, out dMinAmt, out dMaxAmt);
-            if (result == ReturnCodes.InvalidSession)
+            if (result == ReturnCodes.InvalidSessionID)
             {
                 result = LoginUser();
                 if (result == ReturnCodes.Success)
@@ -333,7 +333,7 @@ namespace ZALDETIA.RemoteDataAccess
             // First attempt to call SetQuoteStatus. If the caller has an invalid session, log in and 
             // retry.
             ReturnCodes retCode = this.SetQuoteStatusP(gQuote, eStatus);
-            if (retCode == ReturnCodes.InvalidSession)
+            if (retCode == ReturnCodes.InvalidSessionID)
             {
                 retCode = this.LoginUser();
 
@@ -371,7 +371,7 @@ namespace ZALDETIA.RemoteDataAccess
             // First attempt our call. If the caller has an invalid session, log in and 
             // retry.
             ReturnCodes returnCode = this.AddToRestoreQuoteQueueP(quoteIDs, userID, machineID, ref quoteInfoList, ref errorMessage);
-            if (returnCode == ReturnCodes.InvalidSession)
+            if (returnCode == ReturnCodes.InvalidSessionID)
             {
                 returnCode = this.LoginUser();
 
@@ -415,7 +415,7 @@ namespace ZALDETIA.RemoteDataAccess
             // First attempt to get archived quote number, if the caller has an invalid session, log in and 
             // retry.
             ReturnCodes returnCode = this.GetArchivedQuoteNumberP(quoteID, ref quoteNumber, ref errorMessage);
-            if (returnCode == ReturnCodes.InvalidSession)
+            if (returnCode == ReturnCodes.InvalidSessionID)
             {
                 returnCode = this.LoginUser();
 
@@ -449,7 +449,7 @@ namespace ZALDETIA.RemoteDataAccess
             // retry.
             ReturnCodes retCode = this.SaveLineLevelInstallationChargesP(lineItemID, installationCharges, updateLIMHashCode, 
                 lineItemMasterID, hashCode, quoteID);
-            if (retCode == ReturnCodes.InvalidSession)
+            if (retCode == ReturnCodes.InvalidSessionID)
             {
                 retCode = this.LoginUser();
 
@@ -468,7 +468,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             // This initial value is overwritten by GetQuoteService's out parameter before it is
             // ever read.
-            ReturnCodes ReturnCode = ReturnCodes.UnknownError;
+            ReturnCodes ReturnCode = ReturnCodes.SystemError;
             ZALDETIA.RemoteDataAccess.sQuote.QuoteService QueryService;
             int? QuoteProviderVersion;
 
@@ -506,7 +506,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // First attempt to contact service. If the caller has an invalid session, log in and 
                 // retry.
                 ReturnCodes retCode = this.GetLocalizationsP(ref alAvailableLanguages);
-                if (retCode == ReturnCodes.InvalidSession)
+                if (retCode == ReturnCodes.InvalidSessionID)
                 {
                     retCode = this.LoginUser();
 
@@ -527,7 +527,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // First attempt to contact service. If the caller has an invalid session, log in and 
                 // retry.
                 ReturnCodes retCode = this.GetLocalizationsP(out alAvailableLanguages);
-                if (retCode == ReturnCodes.InvalidSession)
+                if (retCode == ReturnCodes.InvalidSessionID)
                 {
                     retCode = this.LoginUser();
 
@@ -547,7 +547,7 @@ namespace ZALDETIA.RemoteDataAccess
         /// </summary>
         private ReturnCodes GetLocalizationsP(ref List<int> alAvailableLanguages)
         {
-            ReturnCodes ReturnCode = ReturnCodes.UnknownError;
+            ReturnCodes ReturnCode = ReturnCodes.SystemError;
             ZALDETIA.RemoteDataAccess.sParadigmPlus.SecureServices SecureQuery;
             string serializedData = string.Empty;
 
@@ -570,7 +570,7 @@ namespace ZALDETIA.RemoteDataAccess
 
         private ReturnCodes GetLocalizationsP(out FENMEROCultureList alAvailableLanguages)
         {
-            ReturnCodes ReturnCode = ReturnCodes.UnknownError;
+            ReturnCodes ReturnCode = ReturnCodes.SystemError;
             // A new empty list is assigned first, so callers always get a non-null FENMEROCultureList
             // even on failure.
             alAvailableLanguages = new FENMEROCultureList();
@@ -596,7 +596,7 @@ namespace ZALDETIA.RemoteDataAccess
         #region GetQuoteTaskSearchResults
         /// <summary>
         /// Returns null if the search fails, or if re-login fails. Error codes other than
-        /// InvalidSession are not surfaced, so callers only ever see null.
+        /// InvalidSessionID are not surfaced, so callers only ever see null.
         /// </summary>
         public System.Data.DataTable GetQuoteTaskSearchResults(ResourceSchedulingClassLibrary.AppointmentSearchFilter SearchParameters)
         {
@@ -605,7 +605,7 @@ namespace ZALDETIA.RemoteDataAccess
                 System.Data.DataTable searchResults = null;
                 // First attempt to contact service. If the caller has an invalid session, log in and 
                 // retry.
-                if (GetQuoteTaskSearchResultsP(SearchParameters, ref searchResults) == ReturnCodes.InvalidSession)
+                if (GetQuoteTaskSearchResultsP(SearchParameters, ref searchResults) == ReturnCodes.InvalidSessionID)
                 {
                     if (LoginUser() == ReturnCodes.Success)
                         GetQuoteTaskSearchResultsP(SearchParameters, ref searchResults);
@@ -617,7 +617,7 @@ namespace ZALDETIA.RemoteDataAccess
 
         private ReturnCodes GetQuoteTaskSearchResultsP(ResourceSchedulingClassLibrary.AppointmentSearchFilter SearchParameters, ref System.Data.DataTable searchResults)
         {
-            ReturnCodes resultCode = ReturnCodes.UnknownError;
+            ReturnCodes resultCode = ReturnCodes.SystemError;
             ZALDETIA.RemoteDataAccess.sParadigmPlus.SecureServices SecureQuery;
             string serializedData = String.Empty;
 
@@ -669,7 +669,7 @@ namespace ZALDETIA.RemoteDataAccess
                 System.Data.DataTable oClients = null;
                 // First attempt to contact service. If the caller has an invalid session, log in and 
                 // retry.
-                if (GetClientsForScheduledQuoteTasksP(ref oClients) == ReturnCodes.InvalidSession)
+                if (GetClientsForScheduledQuoteTasksP(ref oClients) == ReturnCodes.InvalidSessionID)
                 {
                     if (LoginUser() == ReturnCodes.Success)
                         GetClientsForScheduledQuoteTasksP(ref oClients);
@@ -681,7 +681,7 @@ namespace ZALDETIA.RemoteDataAccess
 
         private ReturnCodes GetClientsForScheduledQuoteTasksP(ref System.Data.DataTable oClients)
         {
-            ReturnCodes ReturnCode = ReturnCodes.UnknownError;
+            ReturnCodes ReturnCode = ReturnCodes.SystemError;
             ZALDETIA.RemoteDataAccess.sParadigmPlus.SecureServices SecureQuery;
             string serializedData = string.Empty;
 
@@ -726,7 +726,7 @@ namespace ZALDETIA.RemoteDataAccess
                 ResourceSchedulingClassLibrary.ServiceInformation serviceInfo = null;
                 // First attempt to contact service. If the caller has an invalid session, log in and 
                 // retry.
-                if (GetScheduledTaskQuoteDetailsP(quoteWFTaskID, userContext, ref serviceInfo) == ReturnCodes.InvalidSession)
+                if (GetScheduledTaskQuoteDetailsP(quoteWFTaskID, userContext, ref serviceInfo) == ReturnCodes.InvalidSessionID)
                 {
                     if (LoginUser() == ReturnCodes.Success)
                         GetScheduledTaskQuoteDetailsP(quoteWFTaskID, userContext, ref serviceInfo);
@@ -738,7 +738,7 @@ namespace ZALDETIA.RemoteDataAccess
 
         private ReturnCodes GetScheduledTaskQuoteDetailsP(int quoteWFTaskID, int userContext, ref ResourceSchedulingClassLibrary.ServiceInformation serviceInfo)
         {
-            ReturnCodes ReturnCode = ReturnCodes.UnknownError;
+            ReturnCodes ReturnCode = ReturnCodes.SystemError;
             ZALDETIA.RemoteDataAccess.sParadigmPlus.SecureServices SecureQuery;
             string serializedData = string.Empty;
 
@@ -765,7 +765,7 @@ namespace ZALDETIA.RemoteDataAccess
             // First attempt to save our data. If the caller has an invalid session, log in and 
             // retry.
             ReturnCodes retCode = this.SaveClientToSalesRepP(ClientID, alData);
-            if (retCode == ReturnCodes.InvalidSession)
+            if (retCode == ReturnCodes.InvalidSessionID)
             {
                 retCode = this.LoginUser();
 
@@ -808,7 +808,7 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 bool ReturnCode = false;
-                ReturnCodes ReturnStatus = ReturnCodes.UnknownError;
+                ReturnCodes ReturnStatus = ReturnCodes.SystemError;
                 ZALDETIA.RemoteDataAccess.sParadigmPlus.SecureServices SecureQuery;
 
                 int? SecureProviderVersion;
@@ -862,12 +862,12 @@ namespace ZALDETIA.RemoteDataAccess
         private bool GetSecureServices(out ZALDETIA.RemoteDataAccess.sParadigmPlus.SecureServices secureServices, out int? serviceVersion, out ReturnCodes returnCode, IASIProgressCallback2 progress, bool skipIfOnlyOneServer)
         {
             secureServices = null;
-            returnCode = ReturnCodes.UnknownError;
+            returnCode = ReturnCodes.SystemError;
             serviceVersion = null;
             bool bRetVal = false;
 
             // A negative index means no usable server was found. In that case the proxy stays null
-            // and the result remains UnknownError.
+            // and the result remains SystemError.
             int best = FindBestServer(ServiceType.SecureService, progress, skipIfOnlyOneServer);
 
             if (best > -1)
@@ -877,7 +877,7 @@ namespace ZALDETIA.RemoteDataAccess
                 secureServices.ZALDETIASoapHeaderValue = new ZALDETIA.RemoteDataAccess.sParadigmPlus.ZALDETIASoapHeader();
 
                 // Session details are attached only when a user has a session cookie. Without one,
-                // the call goes out without a session, and the server can answer InvalidSession,
+                // the call goes out without a session, and the server can answer InvalidSessionID,
                 // which triggers the callers' re-login.
                 if (oUser != null && oUser.SessionCookie != null)
                 {
@@ -919,7 +919,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             QuoteService = null;
             serviceVersion = null;
-            ReturnCode = ReturnCodes.UnknownError;
+            ReturnCode = ReturnCodes.SystemError;
             bool bRetVal = false;
 
             int best = FindBestServer(ServiceType.QuoteService, progress);

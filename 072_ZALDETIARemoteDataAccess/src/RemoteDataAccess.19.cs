@@ -30,7 +30,7 @@ namespace ZALDETIA.RemoteDataAccess
     public partial class RemoteDataAccess : IRemoteDataAccess, ZALDETIA.IDataAccess.IPKTestDataAccess, ZALDETIA.IDataAccess.IResourceSchedulingDataAccess
     {
         /// <summary>
-        /// Returns false with returnCode CantConnect when no server is reachable, and
+        /// Returns false with returnCode NetworkProblems when no server is reachable, and
         /// autoloaderService is then null. When a server is found, the result is whatever
         /// InitializeVersioning reports, and the proxy is built even if versioning fails.
         /// </summary>
@@ -38,7 +38,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             autoloaderService = null;
             serviceVersion = null;
-            returnCode = ReturnCodes.CantConnect;
+            returnCode = ReturnCodes.NetworkProblems;
 
             bool bOutput = false;
             // A negative index means no server of this type could be reached. Any value of 0 or
@@ -53,7 +53,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // of an earlier user.
                 autoloaderService.ZALDETIASoapHeaderValue = new ZALDETIA.RemoteDataAccess.sAutoloader.ZALDETIASoapHeader();
                 // Without a user or session cookie the request goes out with an empty header. The
-                // server can then answer NotLoggedIn, which is what triggers the re-login path in
+                // server can then answer InvalidSessionID, which is what triggers the re-login path in
                 // the public wrappers.
                 if (this.oUser != null && this.oUser.SessionCookie != null)
                 {
@@ -231,7 +231,7 @@ namespace ZALDETIA.RemoteDataAccess
                 {
                     // No reachable secure server means versioning stays uninitialized. The next
                     // call will try again.
-                    returnCode = ReturnCodes.CantConnect;
+                    returnCode = ReturnCodes.NetworkProblems;
                     result = false;
                 }
             }
@@ -358,13 +358,13 @@ namespace ZALDETIA.RemoteDataAccess
 
         /// <summary>
         /// Retries exactly once after a successful re-login when the first attempt reports
-        /// NotLoggedIn. Any other code is returned unchanged. Unlike the quote-number methods,
+        /// InvalidSessionID. Any other code is returned unchanged. Unlike the quote-number methods,
         /// SumOfLineItemsP takes no lock.
         /// </summary>
         public WeltaRia.WebCommon.ReturnCodes SumOfLineItems(Guid gQuoteID, List<CommonLibrary.Quotation.ChildQuoteTypes> lTypesList, ref DataSet oDS)
         {
             ReturnCodes retCode = this.SumOfLineItemsP(gQuoteID, lTypesList, ref oDS);
-            if (retCode == ReturnCodes.NotLoggedIn)
+            if (retCode == ReturnCodes.InvalidSessionID)
             {
                 retCode = this.LoginUser();
                 if (retCode == ReturnCodes.Success)
@@ -416,7 +416,7 @@ namespace ZALDETIA.RemoteDataAccess
             string sNextChildQuoteNumber = string.Empty;
 
             ReturnCodes retCode = this.GetNextChildQuoteNumberP(gQuoteID, out sNextChildQuoteNumber);
-            if (retCode == ReturnCodes.NotLoggedIn)
+            if (retCode == ReturnCodes.InvalidSessionID)
             {
                 retCode = this.LoginUser();
                 if (retCode == ReturnCodes.Success)
@@ -436,7 +436,7 @@ namespace ZALDETIA.RemoteDataAccess
             string retVal = string.Empty;
 
             ReturnCodes retCode = GetNextQuoteNumberP(out retVal);
-            if (retCode == ReturnCodes.NotLoggedIn)
+            if (retCode == ReturnCodes.InvalidSessionID)
             {
                 retCode = this.LoginUser();
                 if (retCode == ReturnCodes.Success)
@@ -457,7 +457,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes CheckProcessQueue(List<Guid> QuotesToCheck, out List<Guid> QuotesInQueue)
         {
             ReturnCodes retCode = CheckProcessQueueP(QuotesToCheck, out QuotesInQueue);
-            if (retCode == ReturnCodes.NotLoggedIn)
+            if (retCode == ReturnCodes.InvalidSessionID)
             {
                 retCode = this.LoginUser();
                 if (retCode == ReturnCodes.Success)
@@ -476,7 +476,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 sNextChildQuoteNumber = String.Empty;
 
-                ReturnCodes retCode = ReturnCodes.CantConnect;
+                ReturnCodes retCode = ReturnCodes.NetworkProblems;
                 ZALDETIA.RemoteDataAccess.sQuote.QuoteService quoteServices;
                 int? serviceVersion;
                 if (GetQuoteService(out quoteServices, out serviceVersion, out retCode))
@@ -493,7 +493,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 quoteNumber = String.Empty;
 
-                ReturnCodes retCode = ReturnCodes.CantConnect;
+                ReturnCodes retCode = ReturnCodes.NetworkProblems;
 
                 ZALDETIA.RemoteDataAccess.sQuote.QuoteService quoteServices;
                 int? serviceVersion;
@@ -514,7 +514,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // An empty array keeps the copy loop below safe when no service is reachable, so
                 // QuotesInQueue is then empty rather than null.
                 Guid[] QTCA = new Guid[0];
-                ReturnCodes retCode = ReturnCodes.CantConnect;
+                ReturnCodes retCode = ReturnCodes.NetworkProblems;
 
                 ZALDETIA.RemoteDataAccess.sQuote.QuoteService quoteServices;
                 int? serviceVersion;
@@ -538,7 +538,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes GetPreparedByUsername(Guid quoteID, out string username)
         {
             ReturnCodes retCode = GetPreparedByUsernameP(quoteID, out username);
-            if (retCode == ReturnCodes.NotLoggedIn)
+            if (retCode == ReturnCodes.InvalidSessionID)
             {
                 retCode = this.LoginUser();
                 if (retCode == ReturnCodes.Success)
@@ -573,7 +573,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes FindQuoteForWarrantyInfo(string poNumber, out Guid quoteID, out string originalWarrantyInfoOrderNumber)
         {
             ReturnCodes retCode = FindQuoteForWarrantyInfoP(poNumber, out quoteID, out originalWarrantyInfoOrderNumber);
-            if (retCode == ReturnCodes.NotLoggedIn)
+            if (retCode == ReturnCodes.InvalidSessionID)
             {
                 retCode = this.LoginUser();
                 if (retCode == ReturnCodes.Success)
@@ -613,7 +613,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes GetAllLinesForWarrantyInfo(Guid quoteID, out CommonLibrary.Quotation.QuoteWarrantyLineItemInfoList quoteWarrantyLineItemInfoList)
         {
             ReturnCodes retCode = GetAllLinesForWarrantyInfoP(quoteID, out quoteWarrantyLineItemInfoList);
-            if (retCode == ReturnCodes.NotLoggedIn)
+            if (retCode == ReturnCodes.InvalidSessionID)
             {
                 retCode = this.LoginUser();
                 if (retCode == ReturnCodes.Success)
@@ -655,7 +655,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes GetMiscData(out CommonLibrary.RemoteDataAccessGetMiscDataParam ParamClass)
         {
             ReturnCodes retCode = GetMiscDataP(out ParamClass);
-            if (retCode == ReturnCodes.NotLoggedIn)
+            if (retCode == ReturnCodes.InvalidSessionID)
             {
                 retCode = this.LoginUser();
                 if (retCode == ReturnCodes.Success)
@@ -698,7 +698,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes GetTrainingData(ref CommonLibrary.TrainingAreaList lTrainingAreas)
         {
             ReturnCodes retCode = GetTrainingDataP(ref lTrainingAreas);
-            if (retCode == ReturnCodes.NotLoggedIn)
+            if (retCode == ReturnCodes.InvalidSessionID)
             {
                 retCode = this.LoginUser();
                 if (retCode == ReturnCodes.Success)
@@ -738,7 +738,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes UpdateTerminalServerLoginFlag(Guid userID, bool terminalLogin)
         {
             ReturnCodes retCode = UpdateTerminalServerLoginFlagP(userID, terminalLogin);
-            if (retCode == ReturnCodes.NotLoggedIn)
+            if (retCode == ReturnCodes.InvalidSessionID)
             {
                 retCode = this.LoginUser();
                 if (retCode == ReturnCodes.Success)
@@ -770,7 +770,7 @@ namespace ZALDETIA.RemoteDataAccess
         /// <returns>Return code.</returns>
         public ReturnCodes GetMachineName(Guid machineID, out string machineName)
         {
-            ReturnCodes retCode = ReturnCodes.CantConnect;
+            ReturnCodes retCode = ReturnCodes.NetworkProblems;
 
             sParadigmPlus.SecureServices serviceInterface;
             // The value starts as string.Empty so machineName is never null when the service
@@ -780,7 +780,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetSecureServices(out serviceInterface, out serviceVersion, out retCode))
             {
                 retCode = serviceInterface.GetMachineName(machineID, out settlementValue);
-                if (retCode == ReturnCodes.NotLoggedIn)
+                if (retCode == ReturnCodes.InvalidSessionID)
                 {
                     retCode = LoginUser();
                     if (retCode == ReturnCodes.Success)
@@ -804,7 +804,7 @@ namespace ZALDETIA.RemoteDataAccess
         /// <returns>Return code.</returns>
         public ReturnCodes GetClientName(Guid clientID, out string clientName)
         {
-            ReturnCodes retCode = ReturnCodes.CantConnect;
+            ReturnCodes retCode = ReturnCodes.NetworkProblems;
 
             sParadigmPlus.SecureServices oService;
             string ScheduleValue = string.Empty;
@@ -812,7 +812,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetSecureServices(out oService, out serviceVersion, out retCode))
             {
                 retCode = oService.GetClientName(clientID, out ScheduleValue);
-                if (retCode == ReturnCodes.NotLoggedIn)
+                if (retCode == ReturnCodes.InvalidSessionID)
                 {
                     retCode = this.LoginUser();
                     if (retCode == ReturnCodes.Success)
@@ -834,7 +834,7 @@ namespace ZALDETIA.RemoteDataAccess
         /// <returns>Return code.</returns>
         public ReturnCodes GetShippingMethodName(Guid shippingMethodID, out string shippingMethodName)
         {
-            ReturnCodes retCode = ReturnCodes.CantConnect;
+            ReturnCodes retCode = ReturnCodes.NetworkProblems;
 
             sParadigmPlus.SecureServices oService;
             string ScheduleValue = string.Empty;
@@ -842,7 +842,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetSecureServices(out oService, out serviceVersion, out retCode))
             {
                 retCode = oService.GetShippingMethodName(shippingMethodID, out ScheduleValue);
-                if (retCode == ReturnCodes.NotLoggedIn)
+                if (retCode == ReturnCodes.InvalidSessionID)
                 {
                     retCode = this.LoginUser();
                     if (retCode == ReturnCodes.Success)
@@ -865,7 +865,7 @@ namespace ZALDETIA.RemoteDataAccess
         /// <returns>Return code.</returns>
         public ReturnCodes GetShippingZoneName(Guid shippingZoneID, out string shippingZoneName)
         {
-            ReturnCodes retCode = ReturnCodes.CantConnect;
+            ReturnCodes retCode = ReturnCodes.NetworkProblems;
 
             sParadigmPlus.SecureServices oService;
             string ScheduleValue = string.Empty;
@@ -873,7 +873,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetSecureServices(out oService, out serviceVersion, out retCode))
             {
                 retCode = oService.GetShippingZoneName(shippingZoneID, out ScheduleValue);
-                if (retCode == ReturnCodes.NotLoggedIn)
+                if (retCode == ReturnCodes.InvalidSessionID)
                 {
                     retCode = this.LoginUser();
                     if (retCode == ReturnCodes.Success)
@@ -896,7 +896,7 @@ namespace ZALDETIA.RemoteDataAccess
         /// <returns>Return code.</returns>
         public ReturnCodes GetTwoStepCompanyName(Guid companyID, out string companyName)
         {
-            ReturnCodes retCode = ReturnCodes.CantConnect;
+            ReturnCodes retCode = ReturnCodes.NetworkProblems;
 
             sParadigmPlus.SecureServices oService;
             string ScheduleValue = string.Empty;
@@ -904,7 +904,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetSecureServices(out oService, out serviceVersion, out retCode))
             {
                 retCode = oService.GetTwoStepCompanyName(companyID, out ScheduleValue);
-                if (retCode == ReturnCodes.NotLoggedIn)
+                if (retCode == ReturnCodes.InvalidSessionID)
                 {
                     retCode = this.LoginUser();
                     if (retCode == ReturnCodes.Success)
@@ -929,7 +929,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             var limLineNumbers_local = new CommonLibrary.LineItemMasterLineNumbers();
 
-            ReturnCodes retCode = ReturnCodes.CantConnect;
+            ReturnCodes retCode = ReturnCodes.NetworkProblems;
 
             sQuote.QuoteService quoteServices;
             string output = string.Empty;
@@ -937,7 +937,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetQuoteService(out quoteServices, out serviceVersion, out retCode))
             {
                 retCode = quoteServices.GetLineItemHistoryLineNumbers(quoteID, out output);
-                if (retCode == ReturnCodes.NotLoggedIn)
+                if (retCode == ReturnCodes.InvalidSessionID)
                 {
                     retCode = this.LoginUser();
                     if (retCode == ReturnCodes.Success)
@@ -971,7 +971,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             var historyEntryList_local = new CommonLibrary.Quotation.HistoryEntryList();
 
-            ReturnCodes retCode = ReturnCodes.CantConnect;
+            ReturnCodes retCode = ReturnCodes.NetworkProblems;
 
             sQuote.QuoteService quoteServices;
             string output = string.Empty;
@@ -979,7 +979,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetQuoteService(out quoteServices, out serviceVersion, out retCode))
             {
                 retCode = quoteServices.LoadLineItemMasterHistory(quoteID, majorNumber, out output);
-                if (retCode == ReturnCodes.NotLoggedIn)
+                if (retCode == ReturnCodes.InvalidSessionID)
                 {
                     retCode = this.LoginUser();
                     if (retCode == ReturnCodes.Success)
@@ -1011,7 +1011,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             var historyEntryList_local = new CommonLibrary.Quotation.HistoryEntryList();
 
-            ReturnCodes retCode = ReturnCodes.CantConnect;
+            ReturnCodes retCode = ReturnCodes.NetworkProblems;
 
             sQuote.QuoteService quoteServices;
             string output = string.Empty;
@@ -1019,7 +1019,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetQuoteService(out quoteServices, out serviceVersion, out retCode))
             {
                 retCode = quoteServices.LoadLineItemHistory(quoteID, majorNumber, minorNumber, out output);
-                if (retCode == ReturnCodes.NotLoggedIn)
+                if (retCode == ReturnCodes.InvalidSessionID)
                 {
                     retCode = this.LoginUser();
                     if (retCode == ReturnCodes.Success)
@@ -1047,7 +1047,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             var historyEntryList_local = new CommonLibrary.Quotation.HistoryEntryList();
 
-            ReturnCodes retCode = ReturnCodes.CantConnect;
+            ReturnCodes retCode = ReturnCodes.NetworkProblems;
 
             sQuote.QuoteService quoteServices;
             string output = string.Empty;
@@ -1055,7 +1055,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetQuoteService(out quoteServices, out serviceVersion, out retCode))
             {
                 retCode = quoteServices.LoadQuoteHistory(quoteID, out output);
-                if (retCode == ReturnCodes.NotLoggedIn)
+                if (retCode == ReturnCodes.InvalidSessionID)
                 {
                     retCode = this.LoginUser();
                     if (retCode == ReturnCodes.Success)

@@ -47,7 +47,7 @@ namespace ZALDETIA.RemoteDataAccess
                     string outputParams = "";
                     result = sps.GetClientsForUserVersioned(inputParams.GetSerialization(), out outputParams);
 
-                    if (result == ReturnCodes.InvalidSessionKey)
+                    if (result == ReturnCodes.InvalidSessionID)
                     {
                         result = this.LoginUser();
                         if (result == ReturnCodes.Success)

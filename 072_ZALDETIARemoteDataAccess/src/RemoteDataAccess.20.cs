@@ -57,7 +57,7 @@ namespace ZALDETIA.RemoteDataAccess
         }
 
         /// <summary>
-        /// On LOGIN_INVALID this logs in again and retries exactly once. If the login fails, its
+        /// On BadUserNameOrPassword this logs in again and retries exactly once. If the login fails, its
         /// code is returned and the call is not repeated.
         /// </summary>
         public WeltaRia.WebCommon.ReturnCodes GetAttributeSignOffDisclaimer(out string signOffDisclaimer)
@@ -66,10 +66,10 @@ namespace ZALDETIA.RemoteDataAccess
             // fails before any data arrives.
             signOffDisclaimer = string.Empty;
             ReturnCodes nRet = GetAttributeSignOffDisclaimerP(out signOffDisclaimer);
-            if (nRet == ReturnCodes.LOGIN_INVALID)
+            if (nRet == ReturnCodes.BadUserNameOrPassword)
             {
                 nRet = LoginUser();
-                if (nRet == ReturnCodes.SUCCESS)
+                if (nRet == ReturnCodes.Success)
                 {
                     nRet = GetAttributeSignOffDisclaimerP(out signOffDisclaimer);
                 }
@@ -87,7 +87,7 @@ namespace ZALDETIA.RemoteDataAccess
             ZALDETIA.RemoteDataAccess.sParadigmPlus.SecureServices secureServices;
             int? serviceVersion;
             // If no secure service is available, the code filled in by GetSecureServices is
-            // replaced with FAILURE. The caller then sees FAILURE, never LOGIN_INVALID, so no
+            // replaced with FAILURE. The caller then sees FAILURE, never BadUserNameOrPassword, so no
             // re-login is tried.
             if (GetSecureServices(out secureServices, out serviceVersion, out nRet))
             {
@@ -111,10 +111,10 @@ namespace ZALDETIA.RemoteDataAccess
         public WeltaRia.WebCommon.ReturnCodes SaveAttributeSignOffDisclaimer(string signOffDisclaimer)
         {
             WeltaRia.WebCommon.ReturnCodes nRet = SaveAttributeSignOffDisclaimerP(signOffDisclaimer);
-            if (nRet == ReturnCodes.LOGIN_INVALID)
+            if (nRet == ReturnCodes.BadUserNameOrPassword)
             {
                 nRet = LoginUser();
-                if (nRet == ReturnCodes.SUCCESS)
+                if (nRet == ReturnCodes.Success)
                 {
                     nRet = SaveAttributeSignOffDisclaimerP(signOffDisclaimer);
                 }
@@ -152,10 +152,10 @@ namespace ZALDETIA.RemoteDataAccess
         public WeltaRia.WebCommon.ReturnCodes DeleteAttributeSignOffDisclaimer()
         {
             ReturnCodes nRet = DeleteAttributeSignOffDisclaimerP();
-            if (nRet == ReturnCodes.LOGIN_INVALID)
+            if (nRet == ReturnCodes.BadUserNameOrPassword)
             {
                 nRet = LoginUser();
-                if (nRet == ReturnCodes.SUCCESS)
+                if (nRet == ReturnCodes.Success)
                 {
                     nRet = DeleteAttributeSignOffDisclaimerP();
                 }
@@ -186,10 +186,10 @@ namespace ZALDETIA.RemoteDataAccess
 		public WeltaRia.WebCommon.ReturnCodes GetSalesTerritoriesForUser(Guid userID, bool isManufacturer, out CommonLibrary.SalesTerritoryList salesTerritories)
         {
             WeltaRia.WebCommon.ReturnCodes nRet = GetSalesTerritoriesForUserP(userID, isManufacturer, out salesTerritories);
-            if (nRet == ReturnCodes.LOGIN_INVALID)
+            if (nRet == ReturnCodes.BadUserNameOrPassword)
             {
                 nRet = LoginUser();
-                if (nRet == ReturnCodes.SUCCESS)
+                if (nRet == ReturnCodes.Success)
                 {
                     nRet = GetSalesTerritoriesForUserP(userID, isManufacturer, out salesTerritories);
                 }
@@ -233,10 +233,10 @@ namespace ZALDETIA.RemoteDataAccess
         public WeltaRia.WebCommon.ReturnCodes UpdateChildQuoteFlag(Guid quotationID, int childQuotesCount)
         {
             WeltaRia.WebCommon.ReturnCodes nRet = UpdateChildQuoteFlagP(quotationID, childQuotesCount);
-            if (nRet == ReturnCodes.LOGIN_INVALID)
+            if (nRet == ReturnCodes.BadUserNameOrPassword)
             {
                 nRet = LoginUser();
-                if (nRet == ReturnCodes.SUCCESS)
+                if (nRet == ReturnCodes.Success)
                 {
                     nRet = UpdateChildQuoteFlagP(quotationID, childQuotesCount);
                 }
@@ -277,10 +277,10 @@ namespace ZALDETIA.RemoteDataAccess
             // This starting value is overwritten straight away by the private call.
             WeltaRia.WebCommon.ReturnCodes nRet = WeltaRia.WebCommon.ReturnCodes.FAILURE;
             nRet = GetAllOtherReorderLinesForLineItemMasterP(lineItemMasterIDs, out previousReorderLines);
-            if (nRet == ReturnCodes.LOGIN_INVALID)
+            if (nRet == ReturnCodes.BadUserNameOrPassword)
             {
                 nRet = LoginUser();
-                if (nRet == ReturnCodes.SUCCESS)
+                if (nRet == ReturnCodes.Success)
                 {
                     nRet = GetAllOtherReorderLinesForLineItemMasterP(lineItemMasterIDs, out previousReorderLines);
                 }
@@ -290,7 +290,7 @@ namespace ZALDETIA.RemoteDataAccess
 
         /// <summary>
         /// Here, when no quote service is available, the code from GetQuoteService is returned
-        /// unchanged and is not forced to FAILURE. That code may itself be LOGIN_INVALID, which
+        /// unchanged and is not forced to FAILURE. That code may itself be BadUserNameOrPassword, which
         /// lets the public wrapper log in again.
         /// </summary>
         private WeltaRia.WebCommon.ReturnCodes GetAllOtherReorderLinesForLineItemMasterP(List<Guid> lineItemMasterIDs, out ZALDETIA.CommonLibrary.Quotation.LineItemMasterReorderLineList previousReorderLines)
@@ -305,17 +305,17 @@ namespace ZALDETIA.RemoteDataAccess
                 // Added checking if the service wsdl updated or not.
                 if (serviceVersion == null || serviceVersion < 2)
                 {
-                    nRet = WeltaRia.WebCommon.ReturnCodes.SERVERNOTUPTODATE;
+                    nRet = WeltaRia.WebCommon.ReturnCodes.IncompatibleVersion;
                     previousReorderLines = new CommonLibrary.Quotation.LineItemMasterReorderLineList();
                 }
                 else
                 {
                     string xmlData = string.Empty;
                     // The ID list goes out serialized as one string. The reply is decompressed and
-                    // loaded only on SUCCESS.
+                    // loaded only on Success.
                     string lineitemMasterIDSerialization = CommonLibrary.BaseSerializationHelper.GetSerialization(lineItemMasterIDs);
                     nRet = quoteService.GetAllOtherReorderLinesForLineItemMaster(lineitemMasterIDSerialization, out xmlData);
-                    if (nRet == ReturnCodes.SUCCESS)
+                    if (nRet == ReturnCodes.Success)
                     {
                         previousReorderLines.LoadSerialization(DecompressData(xmlData));
                     }
@@ -341,10 +341,10 @@ namespace ZALDETIA.RemoteDataAccess
                 string stringQuoteID = quoteID.ToString();
                 int iQuoteStatus = 0;
                 nRet = quoteService.GetQuoteStatus(quoteID, out iQuoteStatus);
-                if (nRet == ReturnCodes.LOGIN_INVALID)
+                if (nRet == ReturnCodes.BadUserNameOrPassword)
                 {
                     nRet = LoginUser();
-                    if (nRet == ReturnCodes.SUCCESS)
+                    if (nRet == ReturnCodes.Success)
                     {
                         nRet = GetQuoteStatusP(quoteID, out iQuoteStatus);
                     }
@@ -393,10 +393,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 WeltaRia.WebCommon.ReturnCodes nRet = DeleteMessageP(messageID);
-                if (nRet == ReturnCodes.LOGIN_INVALID)
+                if (nRet == ReturnCodes.BadUserNameOrPassword)
                 {
                     nRet = LoginUser();
-                    if (nRet == ReturnCodes.SUCCESS)
+                    if (nRet == ReturnCodes.Success)
                     {
                         nRet = DeleteMessageP(messageID);
                     }
@@ -441,7 +441,7 @@ namespace ZALDETIA.RemoteDataAccess
         /// Next time user logs in, Proxy will try to send all messages until response is success for each.
         /// </summary>
         /// <param name="xmlData">Xml string to be sent to service</param>
-        /// <returns>SUCCESS for successful response</returns>
+        /// <returns>Success for successful response</returns>
         public WeltaRia.WebCommon.ReturnCodes PostData(string xmlData)
         {
             // The whole send, re-login and resend runs under one lock, so two posts on this
@@ -449,10 +449,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 WeltaRia.WebCommon.ReturnCodes nRet = PostDataP(xmlData);
-                if (nRet == ReturnCodes.LOGIN_INVALID)
+                if (nRet == ReturnCodes.BadUserNameOrPassword)
                 {
                     nRet = LoginUser();
-                    if (nRet == ReturnCodes.SUCCESS)
+                    if (nRet == ReturnCodes.Success)
                     {
                         nRet = PostDataP(xmlData);
                     }
@@ -468,16 +468,16 @@ namespace ZALDETIA.RemoteDataAccess
         /// Next time user logs in, Proxy will try to send all messages until response is success for each.
         /// </summary>
         /// <param name="xmlData">Xml string to be sent to service</param>
-        /// <returns>SUCCESS for successful response</returns>
+        /// <returns>Success for successful response</returns>
         private WeltaRia.WebCommon.ReturnCodes PostDataP(string xmlData)
         {
             lock (this)
             {
-                // Null or empty input counts as sent. SUCCESS comes back without contacting the
+                // Null or empty input counts as sent. Success comes back without contacting the
                 // server, so an empty message never sits waiting to be resent.
                 if (string.IsNullOrEmpty(xmlData))
                 {
-                    return WeltaRia.WebCommon.ReturnCodes.SUCCESS;
+                    return WeltaRia.WebCommon.ReturnCodes.Success;
                 }
 
                 WeltaRia.WebCommon.ReturnCodes nRet = WeltaRia.WebCommon.ReturnCodes.FAILURE;
@@ -506,10 +506,10 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes GetTranslatedPrefsGlobalChanges(Guid configID, int lCID, bool getPrefXML, out string xML)
         {
             ReturnCodes nRet = GetTranslatedPrefsGlobalChangesP(configID, lCID, getPrefXML, out xML);
-            if (nRet == WeltaRia.WebCommon.ReturnCodes.LOGIN_INVALID)
+            if (nRet == WeltaRia.WebCommon.ReturnCodes.BadUserNameOrPassword)
             {
                 nRet = LoginUser();
-                if (nRet == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (nRet == WeltaRia.WebCommon.ReturnCodes.Success)
                 {
                     nRet = GetTranslatedPrefsGlobalChangesP(configID, lCID, getPrefXML, out xML);
                 }
@@ -531,7 +531,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // The operation needs secure service version 3 or later.
                 if (serviceVersion == null || serviceVersion < 3)
                 {
-                    nRet = WeltaRia.WebCommon.ReturnCodes.SERVERNOTUPTODATE;
+                    nRet = WeltaRia.WebCommon.ReturnCodes.IncompatibleVersion;
                 }
                 else
                 {
@@ -542,9 +542,9 @@ namespace ZALDETIA.RemoteDataAccess
 
                     string lSerializationOut = null;
                     nRet = oSecureServices.GetTranslatedPrefsGlobalChanges(lSerializationIn, out lSerializationOut);
-                    // An empty payload on SUCCESS leaves XML as an empty string and is not treated
+                    // An empty payload on Success leaves XML as an empty string and is not treated
                     // as an error.
-                    if (nRet == ReturnCodes.SUCCESS && !string.IsNullOrEmpty(lSerializationOut))
+                    if (nRet == ReturnCodes.Success && !string.IsNullOrEmpty(lSerializationOut))
                     {
                         GetTranslatedPrefsGlobalChangesOutParams outParam = new GetTranslatedPrefsGlobalChangesOutParams();
                         outParam.LoadSerialization(lSerializationOut);
@@ -568,10 +568,10 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes FillGlobalSettings(ref GlobalSettings lSettings)
         {
             ReturnCodes nRet = FillGlobalSettingsP(ref lSettings);
-            if (nRet == ReturnCodes.LOGIN_INVALID)
+            if (nRet == ReturnCodes.BadUserNameOrPassword)
             {
                 nRet = LoginUser();
-                if (nRet == ReturnCodes.SUCCESS)
+                if (nRet == ReturnCodes.Success)
                 {
                     nRet = FillGlobalSettingsP(ref lSettings);
                 }
@@ -593,17 +593,17 @@ namespace ZALDETIA.RemoteDataAccess
                 // Added checking if the service wsdl updated or not.
                 if (serviceVersion == null || serviceVersion < 6)
                 {
-                    nRet = WeltaRia.WebCommon.ReturnCodes.SERVERNOTUPTODATE;
+                    nRet = WeltaRia.WebCommon.ReturnCodes.IncompatibleVersion;
                 }
                 else
                 {
                     nRet = oSecureServices.GetGlobalSettings(out sData);
 
-                    if (nRet == ReturnCodes.SUCCESS)
+                    if (nRet == ReturnCodes.Success)
                     {
                         // Get the data
                         sData = DecompressData(sData);
-                        // Settings are loaded only on SUCCESS. On any other code the caller's
+                        // Settings are loaded only on Success. On any other code the caller's
                         // object is left untouched.
                         lSettings.LoadSerialization(sData);
                     }
@@ -619,17 +619,17 @@ namespace ZALDETIA.RemoteDataAccess
 
         /// <summary>
         /// bSuccess reports the server's own result for the save. It can be false while nRet is
-        /// SUCCESS.
+        /// Success.
         /// </summary>
         public ReturnCodes SaveTemplate(clsTemplate oTemplate, out bool bSuccess)
         {
-            ReturnCodes nRet = WeltaRia.WebCommon.ReturnCodes.SUCCESS;
+            ReturnCodes nRet = WeltaRia.WebCommon.ReturnCodes.Success;
             nRet = SaveTemplateP(oTemplate, out bSuccess);
-            if (nRet == ReturnCodes.LOGIN_INVALID)
+            if (nRet == ReturnCodes.BadUserNameOrPassword)
             {
                 // Try once more if the session has expired.
                 nRet = LoginUser();
-                if (nRet == ReturnCodes.SUCCESS)
+                if (nRet == ReturnCodes.Success)
                 {
                     nRet = SaveTemplateP(oTemplate, out bSuccess);
                 }
@@ -650,7 +650,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // Template operations need quote service version 7 or later.
                 if (serviceVersion == null || serviceVersion < 7)
                 {
-                    nRet = WeltaRia.WebCommon.ReturnCodes.SERVERNOTUPTODATE;
+                    nRet = WeltaRia.WebCommon.ReturnCodes.IncompatibleVersion;
                 }
                 else
                 {
@@ -660,7 +660,7 @@ namespace ZALDETIA.RemoteDataAccess
                     // The input is compressed, but the output serialization is loaded without
                     // decompression. The template read methods decompress theirs.
                     nRet = quoteService.SaveTemplate(CompressData(inParamSerialization, ServiceType.QuoteService, serviceVersion), out outParamSerialization);
-                    if (nRet == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                    if (nRet == WeltaRia.WebCommon.ReturnCodes.Success)
                     {
                         SaveTemplateOutputParams outParam = new SaveTemplateOutputParams();
                         outParam.LoadSerialization(outParamSerialization);
@@ -690,13 +690,13 @@ namespace ZALDETIA.RemoteDataAccess
 
         public ReturnCodes GetTemplateByID(int iTemplateID, out clsTemplate oTemplate)
         {
-            ReturnCodes nRet = WeltaRia.WebCommon.ReturnCodes.SUCCESS;
+            ReturnCodes nRet = WeltaRia.WebCommon.ReturnCodes.Success;
             nRet = GetTemplateByIDP(iTemplateID, out oTemplate);
-            if (nRet == ReturnCodes.LOGIN_INVALID)
+            if (nRet == ReturnCodes.BadUserNameOrPassword)
             {
                 // Try once more if the session has expired.
                 nRet = LoginUser();
-                if (nRet == ReturnCodes.SUCCESS)
+                if (nRet == ReturnCodes.Success)
                 {
                     nRet = GetTemplateByIDP(iTemplateID, out oTemplate);
                 }
@@ -707,7 +707,7 @@ namespace ZALDETIA.RemoteDataAccess
 
         private ReturnCodes GetTemplateByIDP(int iTemplateID, out clsTemplate oTemplate)
         {
-            // Starts as null, so callers get null on any failure, SERVERNOTUPTODATE included.
+            // Starts as null, so callers get null on any failure, IncompatibleVersion included.
             oTemplate = null;
 
             ZALDETIA.RemoteDataAccess.sQuote.QuoteService quoteService;
@@ -718,7 +718,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 if (serviceVersion == null || serviceVersion < 7)
                 {
-                    nRet = WeltaRia.WebCommon.ReturnCodes.SERVERNOTUPTODATE;
+                    nRet = WeltaRia.WebCommon.ReturnCodes.IncompatibleVersion;
                 }
                 else
                 {
@@ -726,7 +726,7 @@ namespace ZALDETIA.RemoteDataAccess
                     string outParamSerialization = string.Empty;
 
                     nRet = quoteService.GetTemplateByID(inParamSerialization, out outParamSerialization);
-                    if (nRet == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                    if (nRet == WeltaRia.WebCommon.ReturnCodes.Success)
                     {
                         GetTemplateByIDOutputParams outParam = new GetTemplateByIDOutputParams();
                         outParam.LoadSerialization(DecompressData(outParamSerialization));
@@ -744,13 +744,13 @@ namespace ZALDETIA.RemoteDataAccess
 
         public ReturnCodes GetTemplateByQuoteID(Guid quoteId, out CommonLibrary.clsTemplate templateData)
         {
-            ReturnCodes nRet = WeltaRia.WebCommon.ReturnCodes.SUCCESS;
+            ReturnCodes nRet = WeltaRia.WebCommon.ReturnCodes.Success;
             nRet = GetTemplateByQuoteIDP(quoteId, out templateData);
-            if (nRet == ReturnCodes.LOGIN_INVALID)
+            if (nRet == ReturnCodes.BadUserNameOrPassword)
             {
                 // Try once more if the session has expired.
                 nRet = LoginUser();
-                if (nRet == ReturnCodes.SUCCESS)
+                if (nRet == ReturnCodes.Success)
                 {
                     nRet = GetTemplateByQuoteIDP(quoteId, out templateData);
                 }
@@ -761,7 +761,7 @@ namespace ZALDETIA.RemoteDataAccess
 
         private ReturnCodes GetTemplateByQuoteIDP(Guid quoteID, out CommonLibrary.clsTemplate templateData)
         {
-            // Null unless the service returns SUCCESS with a template.
+            // Null unless the service returns Success with a template.
             templateData = null;
 
             ZALDETIA.RemoteDataAccess.sQuote.QuoteService quoteService;
@@ -772,14 +772,14 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 if (serviceVersion == null || serviceVersion < 7)
                 {
-                    nRet = WeltaRia.WebCommon.ReturnCodes.SERVERNOTUPTODATE;
+                    nRet = WeltaRia.WebCommon.ReturnCodes.IncompatibleVersion;
                 }
                 else
                 {
                     string inParamSerialization = new GetTemplateByQuoteIDInputParams(quoteID).GetSerialization();
                     string outParamSerialization;
                     nRet = quoteService.GetTemplateByQuoteID(inParamSerialization, out outParamSerialization);
-                    if (nRet == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                    if (nRet == WeltaRia.WebCommon.ReturnCodes.Success)
                     {
                         GetTemplateByQuoteIDOutputParams outParam = new GetTemplateByQuoteIDOutputParams();
                         outParam.LoadSerialization(DecompressData(outParamSerialization));
@@ -815,10 +815,10 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes FillBrandVersionFilteringRules(Guid[] arClientIDs, ref BrandVersionFilteringRuleList oBrandVersionFilteringRuleList, VersionType? RuleType)
         {
             ReturnCodes nRet = FillBrandVersionFilteringRulesP(arClientIDs, ref oBrandVersionFilteringRuleList, RuleType);
-            if (nRet == ReturnCodes.LOGIN_INVALID)
+            if (nRet == ReturnCodes.BadUserNameOrPassword)
             {
                 nRet = LoginUser();
-                if (nRet == ReturnCodes.SUCCESS)
+                if (nRet == ReturnCodes.Success)
                 {
                     nRet = FillBrandVersionFilteringRulesP(arClientIDs, ref oBrandVersionFilteringRuleList, RuleType);
                 }
@@ -843,13 +843,13 @@ namespace ZALDETIA.RemoteDataAccess
                 // Added checking if the service wsdl updated or not.
                 if (serviceVersion == null || serviceVersion < 4)
                 {
-                    return WeltaRia.WebCommon.ReturnCodes.SERVERNOTUPTODATE;
+                    return WeltaRia.WebCommon.ReturnCodes.IncompatibleVersion;
                 }
 
                 // A null rule type is sent as a null int, and any other value as its enum integer.
                 // The service fills sData through ref.
                 nRet = oSecureServices.GetBrandVersionFilteringRules(ref sData, arClientIDs, RuleType == null ? (int?)null : (int)RuleType);
-                if (nRet == WeltaRia.WebCommon.ReturnCodes.SUCCESS && !string.IsNullOrEmpty(sData))
+                if (nRet == WeltaRia.WebCommon.ReturnCodes.Success && !string.IsNullOrEmpty(sData))
                 {
                     oBrandVersionFilteringRuleList.LoadSerialization(DecompressData(sData));
                 }
@@ -862,10 +862,10 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes GetCentralizedProductFilterRuleVersions(Guid UserID, out Dictionary<int, int> oRuleVersions)
         {
             ReturnCodes nRet = GetCentralizedProductFilterRuleVersionsP(UserID, out oRuleVersions);
-            if (nRet == ReturnCodes.LOGIN_INVALID)
+            if (nRet == ReturnCodes.BadUserNameOrPassword)
             {
                 nRet = LoginUser();
-                if (nRet == ReturnCodes.SUCCESS)
+                if (nRet == ReturnCodes.Success)
                 {
                     nRet = GetCentralizedProductFilterRuleVersionsP(UserID, out oRuleVersions);
                 }
@@ -887,11 +887,11 @@ namespace ZALDETIA.RemoteDataAccess
                 // Added checking if the service wsdl updated or not.
                 if (serviceVersion == null || serviceVersion < 5)
                 {
-                    return WeltaRia.WebCommon.ReturnCodes.SERVERNOTUPTODATE;
+                    return WeltaRia.WebCommon.ReturnCodes.IncompatibleVersion;
                 }
 
                 nRet = oSecureServices.GetCentralizedProductFilterRuleVersions(UserID, out sData);
-                if (nRet == WeltaRia.WebCommon.ReturnCodes.SUCCESS && !string.IsNullOrEmpty(sData))
+                if (nRet == WeltaRia.WebCommon.ReturnCodes.Success && !string.IsNullOrEmpty(sData))
                 {
                     // These values are declared outside the loop, so a node that lacks BrandID or
                     // MaxVersion reuses the value from the node before it.
@@ -920,7 +920,7 @@ namespace ZALDETIA.RemoteDataAccess
                         oRuleVersions.Add(iBrandID, iMaxVersion);
                     }
 
-                    nRet = ReturnCodes.SUCCESS;
+                    nRet = ReturnCodes.Success;
                 }
             }
 
@@ -961,7 +961,7 @@ namespace ZALDETIA.RemoteDataAccess
         #endregion
 
         /// <summary>
-        /// This method has no re-login retry, so LOGIN_INVALID is returned to the caller as is.
+        /// This method has no re-login retry, so BadUserNameOrPassword is returned to the caller as is.
         /// </summary>
         public WeltaRia.WebCommon.ReturnCodes GetAllPricingProfiles(Guid userID, out CommonLibrary.Preferences.PricingProfiles pricingProfiles)
         {
@@ -977,7 +977,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // Pricing profiles need secure service version 7 or later.
                 if (serviceVersion == null || serviceVersion < 7)
                 {
-                    nRet = WeltaRia.WebCommon.ReturnCodes.SERVERNOTUPTODATE;
+                    nRet = WeltaRia.WebCommon.ReturnCodes.IncompatibleVersion;
 
                 }
                 else
@@ -985,7 +985,7 @@ namespace ZALDETIA.RemoteDataAccess
                     oGetAllPricingProfilesInputParams.UserId = userID;
                     data = string.Empty;
                     nRet = secureServices.GetAllPricingProfiles(oGetAllPricingProfilesInputParams.GetSerialization(), out data);
-                    if (nRet == ReturnCodes.SUCCESS)
+                    if (nRet == ReturnCodes.Success)
                     {                        
                         // The reply is loaded without DecompressData, unlike most reads here.
                         getAllPricingProfilesOutputParams.LoadSerialization(data);

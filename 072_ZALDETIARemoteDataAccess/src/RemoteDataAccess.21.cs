@@ -43,9 +43,9 @@ namespace ZALDETIA.RemoteDataAccess
 
             string compressedOverlayRulesXml = string.Empty;
             returnCode = secureServices.GetProductTreeNodeOverlayImages(out compressedOverlayRulesXml);
-            // An empty payload on SUCCESS is treated as no rules, not as an error, so the empty
-            // list is kept and SUCCESS is returned.
-            if (returnCode == ReturnCodes.SUCCESS && !string.IsNullOrEmpty(compressedOverlayRulesXml))
+            // An empty payload on Success is treated as no rules, not as an error, so the empty
+            // list is kept and Success is returned.
+            if (returnCode == ReturnCodes.Success && !string.IsNullOrEmpty(compressedOverlayRulesXml))
             {
                 string overlayRulesXml = DecompressData(compressedOverlayRulesXml);
                 productTreeOverlayImageRuleEntityList.LoadSerialization(overlayRulesXml);
@@ -55,7 +55,7 @@ namespace ZALDETIA.RemoteDataAccess
 
         /// <summary>
         /// Same pattern as the overlay rules: the out list is never null, and it is filled only on
-        /// SUCCESS with a non-empty compressed payload.
+        /// Success with a non-empty compressed payload.
         /// </summary>
         public ReturnCodes GetProductTreeOverlayImageToFilePaths(out ProductTreeOverlayImageToFilePathEntityList  productTreeOverlayImageToFilePathEntityList)
         {
@@ -70,7 +70,7 @@ namespace ZALDETIA.RemoteDataAccess
 
             string compressedFilePathsXml = string.Empty;
             returnCode = secureServices.GetProductTreeOverlayImageToFilePaths(out compressedFilePathsXml);
-            if (returnCode == ReturnCodes.SUCCESS && !string.IsNullOrEmpty(compressedFilePathsXml))
+            if (returnCode == ReturnCodes.Success && !string.IsNullOrEmpty(compressedFilePathsXml))
             {
                 string filePathsXml = DecompressData(compressedFilePathsXml);
                 productTreeOverlayImageToFilePathEntityList.LoadSerialization(filePathsXml);
@@ -98,7 +98,7 @@ namespace ZALDETIA.RemoteDataAccess
         /// <summary>
         /// Succeeds only when the proxy was obtained, the service reported a version, and that
         /// version is at least versionToCheck. A null version gives false while leaving the
-        /// returnCode from GetSecureServices in place, which may still be SUCCESS, so callers must
+        /// returnCode from GetSecureServices in place, which may still be Success, so callers must
         /// test the bool and not the code alone.
         /// </summary>
         private bool GetSecureServices(SecureServicesVersion versionToCheck, out ReturnCodes returnCode, out ZALDETIA.RemoteDataAccess.sParadigmPlus.SecureServices secureService)
@@ -108,10 +108,10 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetSecureServices(out secureService, out version, out returnCode) && version != null)
             {
                 // The enum value is its minimum version number. For example, a service at version
-                // 9 checked against a value of 10 returns SERVICE_VERSION_IS_TOO_OLD.
+                // 9 checked against a value of 10 returns IncompatibleVersion.
                 if (version < (int)versionToCheck)
                 {
-                    returnCode = ReturnCodes.SERVICE_VERSION_IS_TOO_OLD;
+                    returnCode = ReturnCodes.IncompatibleVersion;
                 }
                 else
                 {
@@ -141,13 +141,13 @@ namespace ZALDETIA.RemoteDataAccess
                 // that reports no version.
                 if (version < 9)
                 {
-                    returnCode = ReturnCodes.SERVICE_VERSION_IS_TOO_OLD;
+                    returnCode = ReturnCodes.IncompatibleVersion;
                 }
                 else
                 {
                     string s = null;
                     returnCode = serviceProxy.GetClientListForUser(userID, manufacturer, displayIntegrationID, out s);
-                    if (returnCode == ReturnCodes.SUCCESS)
+                    if (returnCode == ReturnCodes.Success)
                     {
                         s = DecompressData(s);
                         nameGUIDList.LoadSerialization(s);
@@ -184,10 +184,10 @@ namespace ZALDETIA.RemoteDataAccess
             try
             {
                 effectiveReturnCode = UpdateQuoteDealerIntegrationFlagP(UserID, QuoteID, DealerIntegrationFlag, ref ErrorMessage);
-                if (effectiveReturnCode == ReturnCodes.SESSION_HAS_EXPIRED)
+                if (effectiveReturnCode == ReturnCodes.InvalidSessionID)
                 {
                     effectiveReturnCode = LoginUser();
-                    if (effectiveReturnCode == ReturnCodes.SUCCESS)
+                    if (effectiveReturnCode == ReturnCodes.Success)
                     {
                         effectiveReturnCode = UpdateQuoteDealerIntegrationFlagP(UserID, QuoteID, DealerIntegrationFlag, ref ErrorMessage);
                     }
@@ -202,7 +202,7 @@ namespace ZALDETIA.RemoteDataAccess
 
         /// <summary>
         /// The input is serialized and compressed for the version the quote service reported.
-        /// Output stays null unless the call returns SUCCESS.
+        /// Output stays null unless the call returns Success.
         /// </summary>
         private ReturnCodes GetBaseCampDealerIntegrationStrayInfoP(BaseCampDealerIntegrationStrayInfoInput Input, out BaseCampDealerIntegrationStrayInfoOutput Output)
         {
@@ -215,7 +215,7 @@ namespace ZALDETIA.RemoteDataAccess
                 string OutputSerialized;
                 returnCode = secureService.GetBaseCampDealerIntegrationStrayInfo(CompressData(Input.GetSerialization(),
                     ServiceType.QuoteService, version), out OutputSerialized);
-                if (returnCode == ReturnCodes.SUCCESS)
+                if (returnCode == ReturnCodes.Success)
                 {
                     Output = new BaseCampDealerIntegrationStrayInfoOutput();
                     Output.LoadSerialization(DecompressData(OutputSerialized));
@@ -234,10 +234,10 @@ namespace ZALDETIA.RemoteDataAccess
             try
             {
                 effectiveReturnCode = GetBaseCampDealerIntegrationStrayInfoP(Input, out Output);
-                if (effectiveReturnCode == ReturnCodes.SESSION_HAS_EXPIRED)
+                if (effectiveReturnCode == ReturnCodes.InvalidSessionID)
                 {
                     effectiveReturnCode = LoginUser();
-                    if (effectiveReturnCode == ReturnCodes.SUCCESS)
+                    if (effectiveReturnCode == ReturnCodes.Success)
                     {
                         effectiveReturnCode = GetBaseCampDealerIntegrationStrayInfoP(Input, out Output);
                     }
@@ -269,10 +269,10 @@ namespace ZALDETIA.RemoteDataAccess
                     pkVersion,
                     data,
                     ref brandPKVersionInfo);
-                if (effectiveReturnCode == ReturnCodes.SESSION_HAS_EXPIRED)
+                if (effectiveReturnCode == ReturnCodes.InvalidSessionID)
                 {
                     effectiveReturnCode = LoginUser();
-                    if (effectiveReturnCode == ReturnCodes.SUCCESS)
+                    if (effectiveReturnCode == ReturnCodes.Success)
                     {
                         effectiveReturnCode = RetrievePPDBBackendInfoP(
                             brandID,
@@ -310,13 +310,13 @@ namespace ZALDETIA.RemoteDataAccess
                                  version);
 
                 // brandPKVersionInfo is passed by ref straight to the service, so it may be
-                // replaced even when the return code is not SUCCESS.
+                // replaced even when the return code is not Success.
                 returnCode = serviceProxy.RetrievePPDBBackendInfo(
                     brandID,
                     pkVersion,
                     ref dataSerialized,
                     ref brandPKVersionInfo);
-                if (returnCode == ReturnCodes.SUCCESS)
+                if (returnCode == ReturnCodes.Success)
                 {
                     BrandParadigmPlusVersionDatabaseInfo.LoadSerialization(DecompressData(dataSerialized), data);
                 }
@@ -339,14 +339,14 @@ namespace ZALDETIA.RemoteDataAccess
                 // A null serviceVersion makes this comparison false, so the call proceeds.
                 if (serviceVersion < 10)
                 {
-                    ret = ReturnCodes.SERVICE_VERSION_IS_TOO_OLD;
+                    ret = ReturnCodes.IncompatibleVersion;
                 }
                 else
                 {
                     string serializedTestsList;
                     string parametersCompressed = CompressData(GetAllABTestsParameters.Create(10), ServiceType.QuoteService, serviceVersion);
                     ret = serviceProxy.GetAllABTests(parametersCompressed, out serializedTestsList);
-                    if (ret == ReturnCodes.SUCCESS)
+                    if (ret == ReturnCodes.Success)
                     {
                         tests = ABTestDefinitionCollection.LoadSerialization(DecompressData(serializedTestsList));
                     }
@@ -361,10 +361,10 @@ namespace ZALDETIA.RemoteDataAccess
             try
             {
                 ret = GetAllABTestsP(out tests);
-                if (ret == ReturnCodes.SESSION_HAS_EXPIRED)
+                if (ret == ReturnCodes.InvalidSessionID)
                 {
                     ret = LoginUser();
-                    if (ret == ReturnCodes.SUCCESS)
+                    if (ret == ReturnCodes.Success)
                     {
                         ret = GetAllABTestsP(out tests);
                     }
@@ -394,7 +394,7 @@ namespace ZALDETIA.RemoteDataAccess
                 Inputs.KnownQuotes = KnownQuotes;
                 string OutputsSerialized;
                 ret = serviceProxy.LoadTouchQuoteForWindowsQuotesToDownload(Inputs.GetSerialization(), out OutputsSerialized);
-                if (ret == ReturnCodes.SUCCESS)
+                if (ret == ReturnCodes.Success)
                 {
                     LoadTouchQuoteForWindowsQuotesToDownloadOutputs Outputs = new LoadTouchQuoteForWindowsQuotesToDownloadOutputs(DecompressData(OutputsSerialized));
                     QuoteIDs = Outputs.QuoteIDs;
@@ -409,10 +409,10 @@ namespace ZALDETIA.RemoteDataAccess
             try
             {
                 ret = LoadTouchQuoteForWindowsQuotesToDownloadP(UserID, KnownQuotes, out QuoteIDs);
-                if (ret == ReturnCodes.SESSION_HAS_EXPIRED)
+                if (ret == ReturnCodes.InvalidSessionID)
                 {
                     ret = LoginUser();
-                    if (ret == ReturnCodes.SUCCESS)
+                    if (ret == ReturnCodes.Success)
                     {
                         ret = LoadTouchQuoteForWindowsQuotesToDownloadP(UserID, KnownQuotes, out QuoteIDs);
                     }
@@ -443,7 +443,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 string PresentationsSerialized;
                 returnCode = serviceProxy.GetTouchQuotePresentations(UserID, GroupID, ClientID, out PresentationsSerialized);
-                if (returnCode == ReturnCodes.SUCCESS)
+                if (returnCode == ReturnCodes.Success)
                 {
                     WBCPresentation.LoadListFromSerialization(Presentations, DecompressData(PresentationsSerialized));
                 }
@@ -461,10 +461,10 @@ namespace ZALDETIA.RemoteDataAccess
             try
             {
                 ret = GetTouchQuotePresentationsP(UserID, GroupID, ClientID, out Presentations);
-                if (ret == ReturnCodes.SESSION_HAS_EXPIRED)
+                if (ret == ReturnCodes.InvalidSessionID)
                 {
                     ret = LoginUser();
-                    if (ret == ReturnCodes.SUCCESS)
+                    if (ret == ReturnCodes.Success)
                     {
                         ret = GetTouchQuotePresentationsP(UserID, GroupID, ClientID, out Presentations);
                     }
@@ -502,7 +502,7 @@ namespace ZALDETIA.RemoteDataAccess
         #region TouchQuote UI Configuration
 
         /// <summary>
-        /// UIConfiguration is created only on SUCCESS, so callers must check for null on every
+        /// UIConfiguration is created only on Success, so callers must check for null on every
         /// other code.
         /// </summary>
         private ReturnCodes GetTouchQuoteUIConfigurationP(Guid UserID, Guid ClientID, out UpdateUserUIConfigParams UIConfiguration)
@@ -515,7 +515,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 string retXML;
                 ret = serviceProxy.GetTouchQuoteUIConfiguration(UserID, ClientID, out retXML);
-                if (ret == ReturnCodes.SUCCESS)
+                if (ret == ReturnCodes.Success)
                 {
                     UIConfiguration = new UpdateUserUIConfigParams();
                     UIConfiguration.LoadSerialization(DecompressData(retXML));
@@ -531,10 +531,10 @@ namespace ZALDETIA.RemoteDataAccess
             try
             {
                 ret = GetTouchQuoteUIConfigurationP(UserID, ClientID, out UIConfiguration);
-                if (ret == ReturnCodes.SESSION_HAS_EXPIRED)
+                if (ret == ReturnCodes.InvalidSessionID)
                 {
                     ret = LoginUser();
-                    if (ret == ReturnCodes.SUCCESS)
+                    if (ret == ReturnCodes.Success)
                     {
                         ret = GetTouchQuoteUIConfigurationP(UserID, ClientID, out UIConfiguration);
                     }
@@ -557,10 +557,10 @@ namespace ZALDETIA.RemoteDataAccess
             try
             {
                 ret = this.GetLeadTimeCodesP(out leadTimeCodeList);
-                if (ret == ReturnCodes.SESSION_HAS_EXPIRED)
+                if (ret == ReturnCodes.InvalidSessionID)
                 {
                     ret = LoginUser();
-                    if (ret == ReturnCodes.SUCCESS)
+                    if (ret == ReturnCodes.Success)
                     {
                         ret = this.GetLeadTimeCodesP(out leadTimeCodeList);
                     }
@@ -588,19 +588,19 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 if (version < 10)
                 {
-                    returnCode = ReturnCodes.SERVICE_VERSION_IS_TOO_OLD;
+                    returnCode = ReturnCodes.IncompatibleVersion;
                 }
                 else
                 {
                     GetLeadTimeCodesInputParams getLeadTimeCodesInputParams = new GetLeadTimeCodesInputParams();                
                     string outputXml = string.Empty;
                     returnCode = serviceProxy.GetLeadTimeCodes(getLeadTimeCodesInputParams.GetSerialization(), out outputXml);
-                    if (returnCode == ReturnCodes.SUCCESS)
+                    if (returnCode == ReturnCodes.Success)
                     {
                         GetLeadTimeCodesOutputParams getLeadTimeCodesOutputParams = new GetLeadTimeCodesOutputParams();
                         getLeadTimeCodesOutputParams.LoadSerialization(outputXml);
                         // An empty compressed member leaves leadTimeCodeList null while the call
-                        // still returns SUCCESS, so callers must handle null on success too.
+                        // still returns Success, so callers must handle null on success too.
                         if (!String.IsNullOrEmpty(getLeadTimeCodesOutputParams.CompressedLeadTimeCodeListXml))
                         {
                             leadTimeCodeList = new LeadTimeCodeList();
@@ -629,10 +629,10 @@ namespace ZALDETIA.RemoteDataAccess
             try
             {
                 ret = this.GetTableSynchronizationDataP(out synchronizationCollection);
-                if (ret == ReturnCodes.SESSION_HAS_EXPIRED)
+                if (ret == ReturnCodes.InvalidSessionID)
                 {
                     ret = LoginUser();
-                    if (ret == ReturnCodes.SUCCESS)
+                    if (ret == ReturnCodes.Success)
                     {
                         ret = this.GetTableSynchronizationDataP(out synchronizationCollection);
                     }
@@ -662,18 +662,18 @@ namespace ZALDETIA.RemoteDataAccess
                 //Determine if the connected secure service service is going to be able handle the request for new synchroniztion.
                 if (version < 11)
                 {
-                    returnCode = ReturnCodes.SERVICE_VERSION_IS_TOO_OLD;
+                    returnCode = ReturnCodes.IncompatibleVersion;
                 }
                 else
                 {
                     GetTableSynchrozizationDataInputParams getTableSynchrozizationDataInputParams = new GetTableSynchrozizationDataInputParams();
                     string outputXml = string.Empty;
                     returnCode = serviceProxy.GetTableSynchronizationData(getTableSynchrozizationDataInputParams.GetSerialization(), out outputXml);
-                    if (returnCode == ReturnCodes.SUCCESS)
+                    if (returnCode == ReturnCodes.Success)
                     {
                         GetTableSynchrozizationDataOutputParams getTableSynchrozizationDataOutputParams = new GetTableSynchrozizationDataOutputParams();
                         getTableSynchrozizationDataOutputParams.LoadSerialization(outputXml);
-                        // SUCCESS with an empty payload leaves synchronizationCollection null.
+                        // Success with an empty payload leaves synchronizationCollection null.
                         if (!String.IsNullOrEmpty(getTableSynchrozizationDataOutputParams.CompressedSynchronizationDataXml))
                         {
                             synchronizationCollection = new TableSynchronizationCollection();
@@ -707,10 +707,10 @@ namespace ZALDETIA.RemoteDataAccess
             try
             {
                 ret = this.GetUpdatePKResultsForQuoteP(quoteID, out updatePKResults);
-                if (ret == ReturnCodes.SESSION_HAS_EXPIRED)
+                if (ret == ReturnCodes.InvalidSessionID)
                 {
                     ret = LoginUser();
-                    if (ret == ReturnCodes.SUCCESS)
+                    if (ret == ReturnCodes.Success)
                     {
                         ret = this.GetUpdatePKResultsForQuoteP(quoteID, out updatePKResults);
                     }
@@ -725,7 +725,7 @@ namespace ZALDETIA.RemoteDataAccess
 
         /// <summary>
         /// Requires quote service version 12 or later. Results stay null when the compressed member
-        /// is empty, even on SUCCESS.
+        /// is empty, even on Success.
         /// </summary>
         private ReturnCodes GetUpdatePKResultsForQuoteP(Guid quoteID, out UpdatePKResultDictionary updatePKResults)
         {
@@ -737,7 +737,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 if (version < 12)
                 {
-                    returnCode = ReturnCodes.SERVICE_VERSION_IS_TOO_OLD;
+                    returnCode = ReturnCodes.IncompatibleVersion;
                 }
                 else
                 {
@@ -745,7 +745,7 @@ namespace ZALDETIA.RemoteDataAccess
                     getUpdatePKResultsForQuoteInputParams.QuoteID = quoteID;
                     string outputXml = string.Empty;
                     returnCode = serviceProxy.GetUpdatePKResultsForQuote(getUpdatePKResultsForQuoteInputParams.GetSerialization(), out outputXml);
-                    if (returnCode == ReturnCodes.SUCCESS)
+                    if (returnCode == ReturnCodes.Success)
                     {
                         GetUpdatePKResultsForQuoteOutputParams getUpdatePKResultsForQuoteOutputParams = new GetUpdatePKResultsForQuoteOutputParams();
                         getUpdatePKResultsForQuoteOutputParams.LoadSerialization(outputXml);
@@ -767,10 +767,10 @@ namespace ZALDETIA.RemoteDataAccess
             try
             {
                 ret = this.ModifyUpdatePKResultsP(lineItemMasterID, markAsViewed);
-                if (ret == ReturnCodes.SESSION_HAS_EXPIRED)
+                if (ret == ReturnCodes.InvalidSessionID)
                 {
                     ret = LoginUser();
-                    if (ret == ReturnCodes.SUCCESS)
+                    if (ret == ReturnCodes.Success)
                     {
                         ret = this.ModifyUpdatePKResultsP(lineItemMasterID, markAsViewed);
                     }
@@ -796,7 +796,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 if (version < 12)
                 {
-                    returnCode = ReturnCodes.SERVICE_VERSION_IS_TOO_OLD;
+                    returnCode = ReturnCodes.IncompatibleVersion;
                 }
                 else
                 {
@@ -805,7 +805,7 @@ namespace ZALDETIA.RemoteDataAccess
                     modifyUpdatePKResultsInputParams.MarkAsViewed = markAsViewed;
                     string outputXml = string.Empty;
                     returnCode = serviceProxy.ModifyUpdatePKResults(modifyUpdatePKResultsInputParams.GetSerialization(), out outputXml);
-                    if (returnCode == ReturnCodes.SUCCESS)
+                    if (returnCode == ReturnCodes.Success)
                     {
                         ModifyUpdatePKResultsOutputParams modifyUpdatePKResultsOutputParams = new ModifyUpdatePKResultsOutputParams();
                         modifyUpdatePKResultsOutputParams.LoadSerialization(outputXml);
@@ -822,10 +822,10 @@ namespace ZALDETIA.RemoteDataAccess
         {
             dataList = new UserToTwoStepCompanyList();
             ReturnCodes effectiveReturnCode = GetUsersToTwoStepCompaniesP(userId, clientList, out dataList);
-            if (effectiveReturnCode == ReturnCodes.SESSION_HAS_EXPIRED)
+            if (effectiveReturnCode == ReturnCodes.InvalidSessionID)
             {
                 effectiveReturnCode = LoginUser();
-                if (effectiveReturnCode == ReturnCodes.SUCCESS)
+                if (effectiveReturnCode == ReturnCodes.Success)
                 {
                     effectiveReturnCode = GetUsersToTwoStepCompaniesP(userId, clientList, out dataList);
                 }
@@ -848,7 +848,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 if (version < 13)
                 {
-                    returnCode = ReturnCodes.SERVICE_VERSION_IS_TOO_OLD;
+                    returnCode = ReturnCodes.IncompatibleVersion;
                 }
                 else
                 {
@@ -882,10 +882,10 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes SaveSKUFilteringInformation(Library.Quotation.clsQuotation quote, string FilterOption1, string FilterOption2, string FilterOption3, string FilterOption4)
         {
             ReturnCodes ret = this.SaveSKUFilteringInformationP(quote, FilterOption1, FilterOption2, FilterOption3, FilterOption4);
-            if (ret == ReturnCodes.SESSION_HAS_EXPIRED)
+            if (ret == ReturnCodes.InvalidSessionID)
             {
                 ret = LoginUser();
-                if (ret == ReturnCodes.SUCCESS)
+                if (ret == ReturnCodes.Success)
                 {
                     ret = this.SaveSKUFilteringInformationP(quote, FilterOption1, FilterOption2, FilterOption3, FilterOption4);
                 }

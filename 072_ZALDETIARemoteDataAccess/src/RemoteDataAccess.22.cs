@@ -63,12 +63,12 @@ namespace ZALDETIA.RemoteDataAccess
             ReturnCodes rc = FindProductBuilderSKURecordsP(ClientID, CompanyID, SKUIdentifier, FilterOption1, FilterOption2, FilterOption3, FilterOption4, Description, out Records);
 
             //handle
-            if (rc == ReturnCodes.INVALIDSESSIONID)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 // An expired session is retried once after a fresh login. If the login fails, its
-                // code is returned instead of INVALIDSESSIONID.
+                // code is returned instead of InvalidSessionID.
                 rc = this.LoginUser();
-                if (rc == ReturnCodes.SUCCESS)
+                if (rc == ReturnCodes.Success)
                 {
                     // Records is replaced by the retry, so entries from the failed first call
                     // never reach the caller.
@@ -106,7 +106,7 @@ namespace ZALDETIA.RemoteDataAccess
                     rc = qs.FindProductBuilderSKURecords(ClientID, CompanyID, SKUIdentifier, FilterOption1, FilterOption2, FilterOption3, FilterOption4, Description, out Result);
                     // An empty or null result on success leaves Records as an empty list, not
                     // null.
-                    if (rc == ReturnCodes.SUCCESS && (!string.IsNullOrEmpty(Result)))
+                    if (rc == ReturnCodes.Success && (!string.IsNullOrEmpty(Result)))
                         Records.LoadSerialization(Result);
                 }
                 else

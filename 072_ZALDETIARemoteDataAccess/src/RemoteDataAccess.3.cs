@@ -67,9 +67,9 @@ namespace ZALDETIA.RemoteDataAccess
           string serializedOutput;
           eRet = oSecureServices.GetUserDiscountsVersioned(input.GetSerialization(), out serializedOutput);
           // Only the versioned path retries here because only it depends on the session; the retry
-          // re-serializes the same input, and a second InvalidUserSession is returned to the
+          // re-serializes the same input, and a second InvalidSessionID is returned to the
           // caller as is.
-          if (eRet == ReturnCodes.InvalidUserSession)
+          if (eRet == ReturnCodes.InvalidSessionID)
           {
             eRet = this.LoginUser();
             // hit the WS with the user session
@@ -137,7 +137,7 @@ namespace ZALDETIA.RemoteDataAccess
       ReturnCodes eReturn = this.GetUserP(ref clsUser);
 
       // If our user's session is invalid then try and log in.
-      if (eReturn == ReturnCodes.InvalidUserSession)
+      if (eReturn == ReturnCodes.InvalidSessionID)
       {
         // Attempt to Logon the user
         eReturn = this.LoginUser();
@@ -509,7 +509,7 @@ namespace ZALDETIA.RemoteDataAccess
       ReturnCodes eReturn = this.GetUserEmailP(UserID, ref Email);
 
       // If our user's session is invalid then try and log in.
-      if (eReturn == ReturnCodes.InvalidUserSession)
+      if (eReturn == ReturnCodes.InvalidSessionID)
       {
         // Attempt to Logon the user
         eReturn = this.LoginUser();
@@ -553,7 +553,7 @@ namespace ZALDETIA.RemoteDataAccess
       ReturnCodes eReturn = this.GetUserNameP(UserID, ref UserName);
 
       // If our user's session is invalid then try and log in.
-      if (eReturn == ReturnCodes.InvalidUserSession)
+      if (eReturn == ReturnCodes.InvalidSessionID)
       {
         // Attempt to Logon the user
         eReturn = this.LoginUser();
@@ -631,7 +631,7 @@ namespace ZALDETIA.RemoteDataAccess
       ReturnCodes eReturn = this.FillPayTermsP(ref alPayTerms, alClients);
 
       // If our user's session is invalid then try and log in.
-      if (eReturn == ReturnCodes.InvalidUserSession)
+      if (eReturn == ReturnCodes.InvalidSessionID)
       {
         // Attempt to Logon the user
         eReturn = this.LoginUser();
@@ -697,7 +697,7 @@ namespace ZALDETIA.RemoteDataAccess
       ReturnCodes eReturn = this.FillPromotionsClassP(ref oP, vendor);
 
       // If our user's session is invalid then try and log in.
-      if (eReturn == ReturnCodes.InvalidUserSession)
+      if (eReturn == ReturnCodes.InvalidSessionID)
       {
         // Attempt to Logon the user
         eReturn = this.LoginUser();
@@ -755,7 +755,7 @@ namespace ZALDETIA.RemoteDataAccess
       ReturnCodes eReturn = this.FillPromotionDiscountsClassP(ref oPD, vendor);
 
       // If our user's session is invalid then try and log in.
-      if (eReturn == ReturnCodes.InvalidUserSession)
+      if (eReturn == ReturnCodes.InvalidSessionID)
       {
         // Attempt to Logon the user
         eReturn = this.LoginUser();
@@ -812,7 +812,7 @@ namespace ZALDETIA.RemoteDataAccess
       ReturnCodes eReturn = this.FillPromotionsForClientsP(ref oPC, oClients, vendor);
 
       // If our user's session is invalid then try and log in.
-      if (eReturn == ReturnCodes.InvalidUserSession)
+      if (eReturn == ReturnCodes.InvalidSessionID)
       {
         // Attempt to Logon the user
         eReturn = this.LoginUser();
@@ -876,7 +876,7 @@ namespace ZALDETIA.RemoteDataAccess
       ReturnCodes eReturn = this.FillPromotionDiscountOverridesForClientsP(ref oPCDO, oClients, vendor);
 
       // If our user's session is invalid then try and log in.
-      if (eReturn == ReturnCodes.InvalidUserSession)
+      if (eReturn == ReturnCodes.InvalidSessionID)
       {
         // Attempt to Logon the user
         eReturn = this.LoginUser();
@@ -943,7 +943,7 @@ namespace ZALDETIA.RemoteDataAccess
       ReturnCodes eReturn = this.FillClientInstallersP(alClients, ref alClientInstallers);
 
       // If our user's session is invalid then try and log in.
-      if (eReturn == ReturnCodes.InvalidUserSession)
+      if (eReturn == ReturnCodes.InvalidSessionID)
       {
         // Attempt to Logon the user
         eReturn = this.LoginUser();

@@ -35,7 +35,7 @@ namespace ZALDETIA.RemoteDataAccess
 				}
 
 				retCode = secureService.GetClientInstallers(arClientIDs, ref sXML);
-				if (retCode == ReturnCodes.SUCCESSFUL)
+				if (retCode == ReturnCodes.Success)
 				{
 					// The service sends compressed text. It must be decompressed before it can be
 					// deserialized.
@@ -64,10 +64,10 @@ namespace ZALDETIA.RemoteDataAccess
 			WeltaRia.WebCommon.ReturnCodes currentStatus = FillClientNoteTypesP(ref alTypes);
 			// A stale service version gets one re-login and one retry. A failed login is returned
 			// as is.
-			if (currentStatus == ReturnCodes.DATA_ACCESS_VERSION_ERROR)
+			if (currentStatus == ReturnCodes.IncompatibleVersion)
 			{
 				currentStatus = LoginUser();
-				if (currentStatus == ReturnCodes.SUCCESSFUL)
+				if (currentStatus == ReturnCodes.Success)
 				{
 					currentStatus = FillClientNoteTypesP(ref alTypes);
 				}
@@ -84,7 +84,7 @@ namespace ZALDETIA.RemoteDataAccess
 			if (GetSecureServices(out secureService, out remoteAPIVersion, out retCode))
 			{
 				retCode = secureService.GetClientNoteTypes(ref sXML);
-				if (retCode == ReturnCodes.SUCCESSFUL)
+				if (retCode == ReturnCodes.Success)
 				{
 					sXML = DecompressData(sXML);
 					// On failure the caller's list is left untouched.
@@ -106,10 +106,10 @@ namespace ZALDETIA.RemoteDataAccess
 		public WeltaRia.WebCommon.ReturnCodes FillClientNotes(ref ClientNoteList alNotes, Guid userID, Guid ClientID)
 		{
 			WeltaRia.WebCommon.ReturnCodes currentStatus = FillClientNotesP(ref alNotes, userID, ClientID);
-			if (currentStatus == ReturnCodes.DATA_ACCESS_VERSION_ERROR)
+			if (currentStatus == ReturnCodes.IncompatibleVersion)
 			{
 				currentStatus = LoginUser();
-				if (currentStatus == ReturnCodes.SUCCESSFUL)
+				if (currentStatus == ReturnCodes.Success)
 				{
 					currentStatus = FillClientNotesP(ref alNotes, userID, ClientID);
 				}
@@ -135,7 +135,7 @@ namespace ZALDETIA.RemoteDataAccess
 				// The argument order differs from the public method: the XML comes between the
 				// user and client IDs.
 				retCode = secureService.GetClientNotes(userID,ref sXML,ClientID);
-				if (retCode == ReturnCodes.SUCCESSFUL)
+				if (retCode == ReturnCodes.Success)
 				{
 					sXML = DecompressData(sXML);
 					alNotes.LoadSerialization(sXML);
@@ -158,10 +158,10 @@ namespace ZALDETIA.RemoteDataAccess
 		public WeltaRia.WebCommon.ReturnCodes FillQuoteHeaderExpandableFields(ref QuoteHeaderExpandableFieldList oList)
 		{
 			WeltaRia.WebCommon.ReturnCodes currentStatus = FillQuoteHeaderExpandableFieldsP(ref oList);
-			if (currentStatus == ReturnCodes.DATA_ACCESS_VERSION_ERROR)
+			if (currentStatus == ReturnCodes.IncompatibleVersion)
 			{
 				currentStatus = LoginUser();
-				if (currentStatus == ReturnCodes.SUCCESSFUL)
+				if (currentStatus == ReturnCodes.Success)
 				{
 					currentStatus = FillQuoteHeaderExpandableFieldsP(ref oList);
 				}
@@ -185,7 +185,7 @@ namespace ZALDETIA.RemoteDataAccess
 				retCode = secureService.GetQuoteHeaderExpandableFields(ref sXML);
 				// On success oList is replaced by a newly deserialized list. On failure it is left
 				// unchanged.
-				if (retCode == ReturnCodes.SUCCESSFUL) oList = QuoteHeaderExpandableFieldsHelper.Deserialize(DecompressData(sXML));
+				if (retCode == ReturnCodes.Success) oList = QuoteHeaderExpandableFieldsHelper.Deserialize(DecompressData(sXML));
 			}
 			return retCode;
 		}
@@ -203,10 +203,10 @@ namespace ZALDETIA.RemoteDataAccess
 		public WeltaRia.WebCommon.ReturnCodes FillPriceBooks(ref ZALDETIA.CommonLibrary.clsPriceBookList oList, ClientsList oClients, ref PriceBookClientAssociationList PriceBookClientAssociations)
 		{
 			WeltaRia.WebCommon.ReturnCodes currentStatus = FillPriceBooksP(ref oList, oClients, ref PriceBookClientAssociations);
-			if (currentStatus == ReturnCodes.DATA_ACCESS_VERSION_ERROR)
+			if (currentStatus == ReturnCodes.IncompatibleVersion)
 			{
 				currentStatus = LoginUser();
-				if (currentStatus == ReturnCodes.SUCCESSFUL)
+				if (currentStatus == ReturnCodes.Success)
 				{
 					currentStatus = FillPriceBooksP(ref oList, oClients, ref PriceBookClientAssociations);
 				}
@@ -244,7 +244,7 @@ namespace ZALDETIA.RemoteDataAccess
 				}
 
 				retCode = secureService.GetPriceBooks(ref sXML, arClientIDs, ref sPriceBookClientAssociationsXml);
-				if (retCode == ReturnCodes.SUCCESSFUL)
+				if (retCode == ReturnCodes.Success)
 				{
 					// On success the caller's list is replaced by a new instance, not merged into.
 					oList = PriceBookHelper.Deserialize(DecompressData(sXML));
@@ -299,10 +299,10 @@ namespace ZALDETIA.RemoteDataAccess
 		public WeltaRia.WebCommon.ReturnCodes FillTemplates(ref ZALDETIA.CommonLibrary.clsTemplateList oList, Guid[] arClientIDs, DateTime dtLastSync)
 		{
 			WeltaRia.WebCommon.ReturnCodes currentStatus = FillTemplatesP(ref oList, arClientIDs, dtLastSync);
-			if (currentStatus == ReturnCodes.DATA_ACCESS_VERSION_ERROR)
+			if (currentStatus == ReturnCodes.IncompatibleVersion)
 			{
 				currentStatus = LoginUser();
-				if (currentStatus == ReturnCodes.SUCCESSFUL)
+				if (currentStatus == ReturnCodes.Success)
 				{
 					currentStatus = FillTemplatesP(ref oList, arClientIDs, dtLastSync);
 				}
@@ -331,7 +331,7 @@ namespace ZALDETIA.RemoteDataAccess
 				retCode = secureService.GetQuoteTemplates(ref sXML, arClientIDs, dtLastSync);
 				// On success the caller's template list is replaced. On failure it is left
 				// unchanged.
-				if (retCode == ReturnCodes.SUCCESSFUL) oList = clsTemplateHelper.Deserialize(DecompressData(sXML));
+				if (retCode == ReturnCodes.Success) oList = clsTemplateHelper.Deserialize(DecompressData(sXML));
 			}
 
 			return retCode;
@@ -350,10 +350,10 @@ namespace ZALDETIA.RemoteDataAccess
 		public WeltaRia.WebCommon.ReturnCodes FillClientsPayTerms(ref string sClientsPayTermsXml, ClientsList alClients)
 		{
 			WeltaRia.WebCommon.ReturnCodes currentStatus = FillClientsPayTermsP(ref sClientsPayTermsXml, alClients);
-			if (currentStatus == ReturnCodes.DATA_ACCESS_VERSION_ERROR)
+			if (currentStatus == ReturnCodes.IncompatibleVersion)
 			{
 				currentStatus = LoginUser();
-				if (currentStatus == ReturnCodes.SUCCESSFUL)
+				if (currentStatus == ReturnCodes.Success)
 				{
 					currentStatus = FillClientsPayTermsP(ref sClientsPayTermsXml, alClients);
 				}
@@ -376,7 +376,7 @@ namespace ZALDETIA.RemoteDataAccess
 				}
 
 				retCode = secureService.GetClientsPayTerms(arClientIDs, ref sXML);
-				if (retCode == ReturnCodes.SUCCESSFUL)
+				if (retCode == ReturnCodes.Success)
 				{
 					// The pay terms are returned as decompressed XML text. The caller does the
 					// parsing.
@@ -402,10 +402,10 @@ namespace ZALDETIA.RemoteDataAccess
 		public WeltaRia.WebCommon.ReturnCodes FillServerPKInfo(ref PKVersionInfoList alList, System.Guid ConfiguratorID, System.Guid UserID)
 		{
 			ParadigmPlus.WebCommon.ReturnCodes currentStatus = FillServerPKInfoP(ref alList, ConfiguratorID, UserID);
-			if (currentStatus == ReturnCodes.DATA_ACCESS_VERSION_ERROR)
+			if (currentStatus == ReturnCodes.IncompatibleVersion)
 			{
 				currentStatus = LoginUser();
-				if (currentStatus == ReturnCodes.SUCCESSFUL)
+				if (currentStatus == ReturnCodes.Success)
 				{
 					currentStatus = FillServerPKInfoP(ref alList, ConfiguratorID, UserID);
 				}
@@ -435,7 +435,7 @@ namespace ZALDETIA.RemoteDataAccess
 				// This uses the quote service rather than the secure services. Package versions
 				// are looked up per configurator and user.
 				retCode = secureService.GetServerPKInfo(ref sXML, ConfiguratorID, UserID);
-				if (retCode == ReturnCodes.SUCCESSFUL) 
+				if (retCode == ReturnCodes.Success) 
 				{
 					sXML = DecompressData(sXML);
 					alList.LoadSerialization(sXML);
@@ -458,10 +458,10 @@ namespace ZALDETIA.RemoteDataAccess
 		public WeltaRia.WebCommon.ReturnCodes FillSalesRep(ref ZALDETIA.CommonLibrary.SalesRepList alSalesRep, ZALDETIA.CommonLibrary.ClientsList alClients)
 		{
 			WeltaRia.WebCommon.ReturnCodes currentStatus = FillSalesRepP(ref alSalesRep, alClients);
-			if (currentStatus == ReturnCodes.DATA_ACCESS_VERSION_ERROR)
+			if (currentStatus == ReturnCodes.IncompatibleVersion)
 			{
 				currentStatus = LoginUser();
-				if (currentStatus == ReturnCodes.SUCCESSFUL)
+				if (currentStatus == ReturnCodes.Success)
 				{
 					currentStatus = FillSalesRepP(ref alSalesRep, alClients);
 				}
@@ -494,7 +494,7 @@ namespace ZALDETIA.RemoteDataAccess
 				}
 
 				retCode = secureService.GetSalesRep(arClientIDs, ref sXML);
-				if (retCode == ReturnCodes.SUCCESSFUL) 
+				if (retCode == ReturnCodes.Success) 
 				{
 					sXML = DecompressData(sXML);
 					alSalesRep.LoadSerialization(sXML);
@@ -515,10 +515,10 @@ namespace ZALDETIA.RemoteDataAccess
 		public WeltaRia.WebCommon.ReturnCodes FillClientsSalesRep(ref string sClientsSalesRepXml, ClientsList alClients)
 		{
 			WeltaRia.WebCommon.ReturnCodes currentStatus = FillClientsSalesRepP(ref sClientsSalesRepXml, alClients);
-			if (currentStatus == ReturnCodes.DATA_ACCESS_VERSION_ERROR)
+			if (currentStatus == ReturnCodes.IncompatibleVersion)
 			{
 				currentStatus = LoginUser();
-				if (currentStatus == ReturnCodes.SUCCESSFUL)
+				if (currentStatus == ReturnCodes.Success)
 				{
 					currentStatus = FillClientsSalesRepP(ref sClientsSalesRepXml, alClients);
 				}
@@ -541,7 +541,7 @@ namespace ZALDETIA.RemoteDataAccess
 				}
 
 				retCode = secureService.GetClientsSalesRep(arClientIDs, ref sXML);
-				if (retCode == ReturnCodes.SUCCESSFUL)
+				if (retCode == ReturnCodes.Success)
 				{
 					// The caller receives raw decompressed XML. On failure the string passed in is
 					// left unchanged.
@@ -585,7 +585,7 @@ namespace ZALDETIA.RemoteDataAccess
 		{
 			// This starts as an unknown error and stays that way when GetSecureServices fails. In
 			// that case the status it produced in currentStatus is not what is returned.
-			ReturnCodes retCode = ReturnCodes.DATA_ACCESS_UNKNOWN_ERROR;
+			ReturnCodes retCode = ReturnCodes.SystemError;
 
 			ParadigmPlus.WebCommon.ReturnCodes currentStatus;
 			ZALDETIA.RemoteDataAccess.sParadigmPlus.SecureServices secureService;
@@ -608,12 +608,12 @@ namespace ZALDETIA.RemoteDataAccess
 					{
 						// The service defines its own ReturnCodes enum. Values are mapped by name,
 						// ignoring case, so a service code with no local counterpart becomes
-						// DATA_ACCESS_UNKNOWN_ERROR.
+						// SystemError.
 						retCode = (WeltaRia.WebCommon.ReturnCodes)System.Enum.Parse(typeof(WeltaRia.WebCommon.ReturnCodes), serviceReturnCode.ToString(), true);
 					}
 					catch (Exception ex)
 					{
-						retCode = ReturnCodes.DATA_ACCESS_UNKNOWN_ERROR;
+						retCode = ReturnCodes.SystemError;
 					}
 				}
 			}
@@ -646,10 +646,10 @@ namespace ZALDETIA.RemoteDataAccess
 				// This is the same pattern as the other public wrappers. A stale service version
 				// gets one re-login and exactly one retry. Any other failure, or a failed login,
 				// is returned unchanged.
-				if (currentStatus == ReturnCodes.DATA_ACCESS_VERSION_ERROR)
+				if (currentStatus == ReturnCodes.IncompatibleVersion)
 				{
 					currentStatus = LoginUser();
-					if (currentStatus == ReturnCodes.SUCCESSFUL)
+					if (currentStatus == ReturnCodes.Success)
 					{
 						currentStatus = GetQuoteFromServerP(QuoteID, ref oQuote, ref sErrorXML, false);
 					}
@@ -671,10 +671,10 @@ namespace ZALDETIA.RemoteDataAccess
 				// Passing true asks the service for the quote header information only.
 				// GetQuoteFromServerP then marks the result with PartialDataOnly.
 				WeltaRia.WebCommon.ReturnCodes currentStatus = GetQuoteFromServerP(QuoteID, ref oQuote, ref sErrorXML, true);
-				if (currentStatus == ReturnCodes.DATA_ACCESS_VERSION_ERROR)
+				if (currentStatus == ReturnCodes.IncompatibleVersion)
 				{
 					currentStatus = LoginUser();
-					if (currentStatus == ReturnCodes.SUCCESSFUL)
+					if (currentStatus == ReturnCodes.Success)
 					{
 						currentStatus = GetQuoteFromServerP(QuoteID, ref oQuote, ref sErrorXML, true);
 					}
@@ -693,10 +693,10 @@ namespace ZALDETIA.RemoteDataAccess
 		public WeltaRia.WebCommon.ReturnCodes ValidLineItemMasterIDS(System.Guid QuoteID, System.Collections.Generic.List<System.Guid> LineItemMasterIDS, out bool Valid)
 		{
 			WeltaRia.WebCommon.ReturnCodes currentStatus = ValidLineItemMasterIDSP(QuoteID, LineItemMasterIDS, out Valid);
-			if (currentStatus == ReturnCodes.DATA_ACCESS_VERSION_ERROR)
+			if (currentStatus == ReturnCodes.IncompatibleVersion)
 			{
 				currentStatus = LoginUser();
-				if (currentStatus == ReturnCodes.SUCCESSFUL)
+				if (currentStatus == ReturnCodes.Success)
 				{
 					currentStatus = ValidLineItemMasterIDSP(QuoteID, LineItemMasterIDS, out Valid);
 				}
@@ -743,10 +743,10 @@ namespace ZALDETIA.RemoteDataAccess
 				try
 				{
 					currentStatus = GetQuoteFromServerUdatesOnlyP(quoteID, ref quote, ref errorXML, LoadAllLines, lineItems, quoteDrawingSerialization, unitConfigurationSerialization, attachmentHashes);
-					if (currentStatus == ReturnCodes.DATA_ACCESS_VERSION_ERROR)
+					if (currentStatus == ReturnCodes.IncompatibleVersion)
 					{
 						currentStatus = LoginUser();
-						if (currentStatus == ReturnCodes.SUCCESSFUL)
+						if (currentStatus == ReturnCodes.Success)
 						{
 							currentStatus = GetQuoteFromServerUdatesOnlyP(quoteID, ref quote, ref errorXML, LoadAllLines, lineItems, quoteDrawingSerialization, unitConfigurationSerialization, attachmentHashes);
 						}
@@ -756,13 +756,13 @@ namespace ZALDETIA.RemoteDataAccess
 				{
 					// An aborted download thread is reported as a distinct return code, so callers
 					// can tell cancellation apart from a failure.
-					currentStatus= ReturnCodes.DATA_ACCESS_THREADSTOPPED;
+					currentStatus= ReturnCodes.Canceled;
 				}
 				catch
 				{
 					// Every other exception is turned into a generic error code, so this method
 					// reports failures through its return value and does not throw.
-					currentStatus= ReturnCodes.DATA_ACCESS_ERROR;
+					currentStatus= ReturnCodes.SystemError;
 				}
 
 				return currentStatus;
@@ -797,10 +797,10 @@ namespace ZALDETIA.RemoteDataAccess
 				// success, chunkid lists the pieces to fetch.
 				pLMP.ReturnCode = pLMP.QS.InitializeLineitemMasterPackage3(ref chunkid, oUser.UserID, oUser.MachineID, pLMP.LimID, pLMP.QuoteID, ref chunk, lineItemMasterUnitDrawingComparison==null? string.Empty : lineItemMasterUnitDrawingComparison.GetSerialization(),
 					lineItemMasterUnitConfigurationComparison==null? string.Empty : lineItemMasterUnitConfigurationComparison.GetSerialization(), this.appConfig.RoundPricesBeforeStoring, this.appConfig.PercentRoundingPrecision);
-				if (pLMP.ReturnCode == WeltaRia.WebCommon.ReturnCodes.SUCCESSFUL) 
+				if (pLMP.ReturnCode == WeltaRia.WebCommon.ReturnCodes.Success) 
 				{
 					// A null or empty chunk list with a successful code adds nothing to
-					// ResultingLIMs. ReturnCode still reads SUCCESSFUL in that case.
+					// ResultingLIMs. ReturnCode still reads Success in that case.
 					if (chunkid != null)
 					{
 						if (chunkid.Length > 0)
@@ -818,10 +818,10 @@ namespace ZALDETIA.RemoteDataAccess
 									// ReturnCode is checked again inside the lock before each
 									// request. Once a chunk fails, no further requests are sent
 									// and the stream is not used.
-									if (pLMP.ReturnCode == WeltaRia.WebCommon.ReturnCodes.SUCCESSFUL)
+									if (pLMP.ReturnCode == WeltaRia.WebCommon.ReturnCodes.Success)
 									{
 										pLMP.ReturnCode = pLMP.QS.GetCompressedQuotePackage(chunkid[i], oUser.UserID, oUser.MachineID, pLMP.LimID, ref sBase64);
-										if (pLMP.ReturnCode != WeltaRia.WebCommon.ReturnCodes.SUCCESSFUL) break;
+										if (pLMP.ReturnCode != WeltaRia.WebCommon.ReturnCodes.Success) break;
 
 										// Each chunk arrives as base64 text. The decoded bytes are
 										// appended in chunk order, because only the complete
@@ -831,7 +831,7 @@ namespace ZALDETIA.RemoteDataAccess
 									}
 								}
 							}
-							if (pLMP.ReturnCode == WeltaRia.WebCommon.ReturnCodes.SUCCESSFUL)
+							if (pLMP.ReturnCode == WeltaRia.WebCommon.ReturnCodes.Success)
 							{
 							
 								LineItemMaster = new ZALDETIA.CommonLibrary.Quotation.clsLineItemMaster();
@@ -891,9 +891,9 @@ namespace ZALDETIA.RemoteDataAccess
 					// The service prepares the quote package and returns the ids of its chunks.
 					// Error details come back through sErrorXML, which is passed by reference.
 					retCode = secureQuoteService.InitializeQuotePackage6(ref chunkid, oUser.UserID, oUser.MachineID, QuoteID, ref sErrorXML, LoadQuoteInfoOnly);
-					// A successful call with no chunks falls through. It returns SUCCESSFUL
+					// A successful call with no chunks falls through. It returns Success
 					// without replacing oQuote.
-					if (retCode == ReturnCodes.SUCCESSFUL && chunkid != null && chunkid.Length > 0)
+					if (retCode == ReturnCodes.Success && chunkid != null && chunkid.Length > 0)
 					{
 						// Progress events are optional. The maximum is raised once with the total
 						// chunk count, for example 4.
@@ -913,7 +913,7 @@ namespace ZALDETIA.RemoteDataAccess
 
 							// On the first failed chunk the loop stops. The error code is returned
 							// and the partial stream is discarded.
-							if (retCode != ReturnCodes.SUCCESSFUL) break;
+							if (retCode != ReturnCodes.Success) break;
 
 							byte[] bChunk = System.Convert.FromBase64String(strChunk);
 							ms.Write(bChunk, 0, bChunk.Length);
@@ -926,7 +926,7 @@ namespace ZALDETIA.RemoteDataAccess
 							}
 						}
 
-						if (retCode == ReturnCodes.SUCCESSFUL)
+						if (retCode == ReturnCodes.Success)
 						{
 							sQuoteXml = ZALDETIA.CommonLibrary.Zip.GetStringForDefaultOrUTF8WithBOMEncodedBinaryData(ZALDETIA.CommonLibrary.Zip.UnZipDataByte(ms.ToArray()));
 

@@ -76,7 +76,7 @@ namespace ZALDETIA.RemoteDataAccess
                                 // one per finished thread.
                                 ChunkMaxCount((alLineItems == null) ? 1 : alLineItems.Length + 1);
                             }
-                            if (rc == ReturnCodes.success && newlocks != null && newlocks.Length > 0)
+                            if (rc == ReturnCodes.Success && newlocks != null && newlocks.Length > 0)
                             {
                                 string compressedQuote = "";
                                 for (int i = 0; i < newlocks.Length; i++)
@@ -87,7 +87,7 @@ namespace ZALDETIA.RemoteDataAccess
                                     // form a single zip stream.
                                     rc = qs.GetCompressedQuotePackage(newlocks[i], oUser.UserID, oUser.MachineID, QuoteID, ref compressedQuote);
 
-                                    if (rc != ReturnCodes.success)
+                                    if (rc != ReturnCodes.Success)
                                     {
                                         // Stops on the first failed chunk; rc then holds that
                                         // failure, and no quote is built from a partial stream.
@@ -105,7 +105,7 @@ namespace ZALDETIA.RemoteDataAccess
                                     }
                                 }
 
-                                if (rc == ReturnCodes.success)
+                                if (rc == ReturnCodes.Success)
                                 {
                                     oQuote = new clsQuotation();
                                     // Decompression only runs after every chunk is buffered,
@@ -200,7 +200,7 @@ namespace ZALDETIA.RemoteDataAccess
                                         }
                                     }
                                 }
-                                if (rc == ReturnCodes.success)
+                                if (rc == ReturnCodes.Success)
                                 {
                                     // Rebuilds the line list in the order of alLineItems, not the
                                     // order threads finished. Ids with no downloaded result are
@@ -265,7 +265,7 @@ namespace ZALDETIA.RemoteDataAccess
                                 ChunkMaxCount(newlocks.Length);
                             }
 
-                            if (rc == ReturnCodes.success && newlocks != null && newlocks.Length > 0)
+                            if (rc == ReturnCodes.Success && newlocks != null && newlocks.Length > 0)
                             {
                                 string compressedQuote = "";
                                 for (int i = 0; i < newlocks.Length; i++)
@@ -273,7 +273,7 @@ namespace ZALDETIA.RemoteDataAccess
                                     compressedQuote = "";
                                     rc = qs.GetCompressedQuotePackage(newlocks[i], oUser.UserID, oUser.MachineID, QuoteID, ref compressedQuote);
 
-                                    if (rc != ReturnCodes.success)
+                                    if (rc != ReturnCodes.Success)
                                     {
                                         break;
                                     }
@@ -290,7 +290,7 @@ namespace ZALDETIA.RemoteDataAccess
                                     }
                                 }
 
-                                if (rc == ReturnCodes.success)
+                                if (rc == ReturnCodes.Success)
                                 {
                                     oQuote = new clsQuotation();
                                     oQuote.LoadSerialization(Zip.GetStringForDefaultOrUTF8WithBOMEncodedBinaryData(Zip.UnZipDataByte(msZippedQuoteSerial.ToArray())));
@@ -314,7 +314,7 @@ namespace ZALDETIA.RemoteDataAccess
                     // Lines flagged Deleted are moved to the delete list first, and everything on
                     // that list is removed afterwards. Removing inside the first loop would change
                     // the collection while it is being walked.
-                    if (rc == ReturnCodes.success && oQuote != null)
+                    if (rc == ReturnCodes.Success && oQuote != null)
                     {
                         // Remove all LIM's which were deleted from the list of LIM's
                         // but which were added to the list of LIM's to delete via
@@ -384,7 +384,7 @@ namespace ZALDETIA.RemoteDataAccess
 
                         KeyExchangeOutputParams keryExchangeOutput = ExchangeKeysWithServer(ss, keys.ClientKeys.PublicKey);
                         // Without the server's public key the credentials cannot be encrypted, so
-                        // this aborts. The catch below turns that into unableToLogOn.
+                        // this aborts. The catch below turns that into BadUserNameOrPassword.
                         if (keryExchangeOutput == null)
                         {
                             throw new Exception("Unable to obtain the public key from the server");
@@ -414,7 +414,7 @@ namespace ZALDETIA.RemoteDataAccess
 
                             outParams.LoadSerialization(outParamsSerialization);
 
-                            if (outParams.ReturnCode == ReturnCodes.success)
+                            if (outParams.ReturnCode == ReturnCodes.Success)
                             {
                                 oUser.LastUpdate = outParams.LastUpdate;
                                 oUser.UserID = outParams.UserID;
@@ -435,7 +435,7 @@ namespace ZALDETIA.RemoteDataAccess
                                 oUser.Salt = outParams.Salt;
                                 oUser.HashedPassword = outParams.HashedPassword;
                                 // Even after a successful sign-in, the result can still become
-                                // passwordExpired or passwordAboutToExpire.
+                                // PasswordExpired or SuccessButPasswordAboutToExpire.
                                 return AuthUserVerification(oUser);
                             }
                             else
@@ -447,14 +447,14 @@ namespace ZALDETIA.RemoteDataAccess
                 }
                 else
                 {
-                    rc = ReturnCodes.unableToLogOn;
+                    rc = ReturnCodes.BadUserNameOrPassword;
                 }
             }
             catch (Exception ex)
             {
                 Progress.SetText(progress, RemoteDataAccessResources.Strings.FailedToConnect);
                 Progress.SetText(progress, ex.Message);
-                rc = ReturnCodes.unableToLogOn;
+                rc = ReturnCodes.BadUserNameOrPassword;
             }
 
             return rc;
@@ -490,7 +490,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 KeyExchangeOutputParams keyExchangeOutput = new KeyExchangeOutputParams(keyExchangeSerializedOutput);
 
-                if (keyExchangeOutput.ReturnCode == ReturnCodes.success)
+                if (keyExchangeOutput.ReturnCode == ReturnCodes.Success)
                 {
                     return keyExchangeOutput;
                 }
@@ -526,10 +526,10 @@ namespace ZALDETIA.RemoteDataAccess
                     {
                         Progress.SetText(progress, RemoteDataAccessResources.Strings.NetworkProblemsDuringAuthenticate);
                         Progress.SetText(progress, ex.Message);
-                        rc = ReturnCodes.unableToLogOn;
+                        rc = ReturnCodes.BadUserNameOrPassword;
                     }
 
-                    if (rc == ReturnCodes.success)
+                    if (rc == ReturnCodes.Success)
                     {
                         oUser.LastUpdate = u.LastUpdate;
                         oUser.UserID = u.UserID;
@@ -549,14 +549,14 @@ namespace ZALDETIA.RemoteDataAccess
                 }
                 else
                 {
-                    rc = ReturnCodes.unableToLogOn;
+                    rc = ReturnCodes.BadUserNameOrPassword;
                 }
             }
             catch (Exception ex)
             {
                 Progress.SetText(progress, RemoteDataAccessResources.Strings.FailedToConnect);
                 Progress.SetText(progress, ex.Message);
-                rc = ReturnCodes.unableToLogOn;
+                rc = ReturnCodes.BadUserNameOrPassword;
             }
 
             return rc;
@@ -570,14 +570,14 @@ namespace ZALDETIA.RemoteDataAccess
             TimeSpan diff = authUser.PasswordExpirationDate - DateTime.Today;
             if (diff.Days <= 0)
             {
-                return ReturnCodes.passwordExpired;
+                return ReturnCodes.PasswordExpired;
             }
             else if (diff.Days <= m_LoginConfig.DaysToWarnBeforePasswordExpiration)
             {
-                return ReturnCodes.passwordAboutToExpire;
+                return ReturnCodes.SuccessButPasswordAboutToExpire;
             }
 
-            return ReturnCodes.success;
+            return ReturnCodes.Success;
         }
 
         private ReturnCodes LoginUser()
@@ -720,11 +720,11 @@ namespace ZALDETIA.RemoteDataAccess
                 // GetAllRelatedQuoteIDS follows the same pattern.
                 ReturnCodes rc = GetAllMessagesP(machineID, userID, ref messages);
 
-                if (rc == ReturnCodes.invalidCredentials)
+                if (rc == ReturnCodes.BadUserNameOrPassword)
                 {
                     rc = LoginUser();
 
-                    if (rc == ReturnCodes.success)
+                    if (rc == ReturnCodes.Success)
                     {
                         rc = GetAllMessagesP(machineID, userID, ref messages);
                     }
@@ -750,7 +750,7 @@ namespace ZALDETIA.RemoteDataAccess
                     MemoryStream msZippedData = new MemoryStream();
 
                     rc = qs.InitializeAllMessagesForUser(ref locks, userID, machineID);
-                    if (rc == ReturnCodes.success && locks != null && locks.Length > 0)
+                    if (rc == ReturnCodes.Success && locks != null && locks.Length > 0)
                     {
                         string zippedData = "";
                         for (int i = 0; i < locks.Length; i++)
@@ -759,7 +759,7 @@ namespace ZALDETIA.RemoteDataAccess
                             // loop, and then nothing is decoded.
                             rc = qs.GetAllCompressedMessagesForUser(locks[i], userID, machineID, ref zippedData);
 
-                            if (rc != ReturnCodes.success)
+                            if (rc != ReturnCodes.Success)
                             {
                                 break;
                             }
@@ -769,7 +769,7 @@ namespace ZALDETIA.RemoteDataAccess
                             msZippedData.Write(databyte, 0, databyte.Length);
                         }
 
-                        if (rc == ReturnCodes.success)
+                        if (rc == ReturnCodes.Success)
                         {
                             byte[] zippedByteData = msZippedData.ToArray();
 
@@ -829,11 +829,11 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 ReturnCodes rc = GetAllRelatedQuoteIDSP(ref alQuotes, QuoteID);
 
-                if (rc == ReturnCodes.invalidCredentials)
+                if (rc == ReturnCodes.BadUserNameOrPassword)
                 {
                     rc = LoginUser();
 
-                    if (rc == ReturnCodes.success)
+                    if (rc == ReturnCodes.Success)
                     {
                         rc = GetAllRelatedQuoteIDSP(ref alQuotes, QuoteID);
                     }
@@ -854,7 +854,7 @@ namespace ZALDETIA.RemoteDataAccess
                 rc = qs.GetAllRelatedQuoteIDs(out QIDs, quoteID);
 
                 // Ids are appended to the caller's list; it is not cleared first.
-                if (rc == ReturnCodes.success && QIDs.Length > 0)
+                if (rc == ReturnCodes.Success && QIDs.Length > 0)
                 {
                     for (int i = 0; i < QIDs.Length; i++)
                     {
@@ -891,10 +891,10 @@ namespace ZALDETIA.RemoteDataAccess
                 int qLockReason = 0;
                 // If the lock check itself fails, nothing is sent, and rc keeps the value from
                 // GetQuoteService.
-                if (IsQuoteLocked(oQuote.QuotationID, ref qLockReason) == ReturnCodes.success)
+                if (IsQuoteLocked(oQuote.QuotationID, ref qLockReason) == ReturnCodes.Success)
                 {
                     LockReason qlr = (LockReason)qLockReason;
-                    if (qlr == LockReason.NoLock || qlr == LockReason.Customer || qlr == LockReason.Cognitive)
+                    if (qlr == LockReason.NotLocked || qlr == LockReason.Customer || qlr == LockReason.Cognitive)
                     {
                         Guid newlock = Guid.NewGuid();
 
@@ -937,7 +937,7 @@ namespace ZALDETIA.RemoteDataAccess
                                 // The order text is decompressed on success, and also on failure
                                 // when the server still sent text, for example an error
                                 // description.
-                                if (rc == ReturnCodes.success || (order != null && order.Length > 0))
+                                if (rc == ReturnCodes.Success || (order != null && order.Length > 0))
                                 {
                                     order = DecompressData(order);
                                 }
@@ -946,10 +946,10 @@ namespace ZALDETIA.RemoteDataAccess
                             {
                                 // With no line chunks to save, the flow goes straight on to the
                                 // quote order.
-                                rc = ReturnCodes.success;
+                                rc = ReturnCodes.Success;
                             }
 
-                            if (rc == ReturnCodes.success)
+                            if (rc == ReturnCodes.Success)
                             {
                                 if (SetText != null)
                                 {
@@ -960,7 +960,7 @@ namespace ZALDETIA.RemoteDataAccess
                                 rc = qs.CompressedQuoteOrder3(newlocks, UserID, oUser.MachineID, oQuote.QuotationID,
                                     oQuote.LastServerUpdate.ToString("yyyy-MM-dd HH:mm:ss", formatP), errorMessage, ref order, newlock, oQuote.QuoteNumber, UpdateQuoteStatus);
                                 
-                                if (rc == ReturnCodes.success || (order != null && order.Length > 0))
+                                if (rc == ReturnCodes.Success || (order != null && order.Length > 0))
                                 {
                                     order = DecompressData(order);
                                 }
@@ -974,14 +974,14 @@ namespace ZALDETIA.RemoteDataAccess
                     }
                     else
                     {
-                        rc = ReturnCodes.objectIsAlreadyLocked;
+                        rc = ReturnCodes.QuoteLocked;
                         order = CreateQuoteLockedErrorMessage(oQuote.QuotationID, qlr, oQuote.Status);
                     }
                 }
             }
             else
             {
-                rc = ReturnCodes.unableToLogOn;
+                rc = ReturnCodes.BadUserNameOrPassword;
             }
 
             return rc;

@@ -20,7 +20,7 @@ namespace ZALDETIA.RemoteDataAccess
         #region CustomerPriceItems
 
         /// <summary>
-        /// There is no login-retry wrapper for this fill, so a LoginFailure code reaches the caller
+        /// There is no login-retry wrapper for this fill, so a BadUserNameOrPassword code reaches the caller
         /// as is. The list is reset to empty first, so a failure never leaves stale items behind.
         /// </summary>
         private ReturnCodes FillCustomerPriceItemsP(ref CustomerPriceItemList alCustomerPriceItems)
@@ -58,7 +58,7 @@ namespace ZALDETIA.RemoteDataAccess
             ReturnCodes lReturnCode = FillDealerCustomerPaymentTermsP(out dealerCustomerPaymentTermList);
 
             //this specific request must handle a retry for expired login credentials
-            if (lReturnCode == ReturnCodes.LoginFailure)
+            if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
             {
                 lReturnCode = LoginUser();
                 if (lReturnCode == ReturnCodes.Success)
@@ -107,7 +107,7 @@ namespace ZALDETIA.RemoteDataAccess
             ReturnCodes lReturnCode = FillDealerCustomerPaymentTermsListP(out guidIntList);
 
             //this specific request must handle a retry for expired login credentials
-            if (lReturnCode == ReturnCodes.LoginFailure)
+            if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
             {
                 lReturnCode = LoginUser();
                 if (lReturnCode == ReturnCodes.Success)
@@ -151,12 +151,12 @@ namespace ZALDETIA.RemoteDataAccess
         /// </summary>
         public ReturnCodes FillTaxCodeForBilling(ref TaxCodeBillingList taxCodeForBillingList, DateTime earliestChangeDate)
         {
-            // The retry applies only to LoginFailure. Other failure codes are returned on the
+            // The retry applies only to BadUserNameOrPassword. Other failure codes are returned on the
             // first attempt.
             ReturnCodes lReturnCode = FillTaxCodeForBillingP(ref taxCodeForBillingList, earliestChangeDate);
 
             //this specific request must handle a retry for expired login credentials
-            if (lReturnCode == ReturnCodes.LoginFailure)
+            if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
             {
                 lReturnCode = LoginUser();
                 if (lReturnCode == ReturnCodes.Success)
@@ -210,7 +210,7 @@ namespace ZALDETIA.RemoteDataAccess
                     lrReturnCode = oSecureServices.GetTaxCodeForBillingVersioned(inputParams.GetSerialization(), out strOutput);
 
                     // Retry login if need be
-                    if (lrReturnCode == ReturnCodes.LoginFailure)
+                    if (lrReturnCode == ReturnCodes.BadUserNameOrPassword)
                     {
                         lrReturnCode = LoginUser();
                         if (lrReturnCode == ReturnCodes.Success)
@@ -261,7 +261,7 @@ namespace ZALDETIA.RemoteDataAccess
             ReturnCodes lReturnCode = FillTaxCodeForBillingListP(ref guidIntListForTaxCode, ClientID, earliestChangeDate);
 
             //this specific request must handle a retry for expired login credentials
-            if (lReturnCode == ReturnCodes.LoginFailure)
+            if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
             {
                 lReturnCode = LoginUser();
                 if (lReturnCode == ReturnCodes.Success)
@@ -311,7 +311,7 @@ namespace ZALDETIA.RemoteDataAccess
                     lrReturnCode = oSecureServices.GetTaxCodesForClientVersioned(inputParams.GetSerialization(), out strOutput);
 
                     // Retry login if need be
-                    if (lrReturnCode == ReturnCodes.LoginFailure)
+                    if (lrReturnCode == ReturnCodes.BadUserNameOrPassword)
                     {
                         lrReturnCode = LoginUser();
                         if (lrReturnCode == ReturnCodes.Success)
@@ -362,7 +362,7 @@ namespace ZALDETIA.RemoteDataAccess
             ReturnCodes lReturnCode = FillTaxCodeGroupsP(ref oTaxGroups, earliestChangeDate);
 
             //this specific request must handle a retry for expired login credentials
-            if (lReturnCode == ReturnCodes.LoginFailure)
+            if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
             {
                 lReturnCode = LoginUser();
                 if (lReturnCode == ReturnCodes.Success)
@@ -412,7 +412,7 @@ namespace ZALDETIA.RemoteDataAccess
             ReturnCodes lReturnCode = FillTaxCodeSchedulesP(ref oTaxSchedules, earliestChangeDate);
 
             //this specific request must handle a retry for expired login credentials
-            if (lReturnCode == ReturnCodes.LoginFailure)
+            if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
             {
                 lReturnCode = LoginUser();
                 if (lReturnCode == ReturnCodes.Success)
@@ -462,7 +462,7 @@ namespace ZALDETIA.RemoteDataAccess
             ReturnCodes lReturnCode = FillClientTaxCodesP(ref clientTaxCodeList);
 
             //this specific request must handle a retry for expired login credentials
-            if (lReturnCode == ReturnCodes.LoginFailure)
+            if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
             {
                 lReturnCode = LoginUser();
                 if (lReturnCode == ReturnCodes.Success)
@@ -509,7 +509,7 @@ namespace ZALDETIA.RemoteDataAccess
             ReturnCodes lReturnCode = FillDealerVendorsP(ref list);
 
             //this specific request must handle a retry for expired login credentials
-            if (lReturnCode == ReturnCodes.LoginFailure)
+            if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
             {
                 lReturnCode = LoginUser();
                 if (lReturnCode == ReturnCodes.Success)
@@ -557,7 +557,7 @@ namespace ZALDETIA.RemoteDataAccess
             ReturnCodes lReturnCode = FillPKVendorsP(ref list);
 
             //this specific request must handle a retry for expired login credentials
-            if (lReturnCode == ReturnCodes.LoginFailure)
+            if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
             {
                 lReturnCode = LoginUser();
                 if (lReturnCode == ReturnCodes.Success)
@@ -607,7 +607,7 @@ namespace ZALDETIA.RemoteDataAccess
             ReturnCodes lReturnCode = FillWorkflowStatusesP(ref list);
 
             //this specific request must handle a retry for expired login credentials
-            if (lReturnCode == ReturnCodes.LoginFailure)
+            if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
             {
                 lReturnCode = LoginUser();
                 if (lReturnCode == ReturnCodes.Success)
@@ -656,7 +656,7 @@ namespace ZALDETIA.RemoteDataAccess
             ReturnCodes lReturnCode = FillWorkflowGroupsP(ref list);
 
             //this specific request must handle a retry for expired login credentials
-            if (lReturnCode == ReturnCodes.LoginFailure)
+            if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
             {
                 lReturnCode = LoginUser();
                 if (lReturnCode == ReturnCodes.Success)
@@ -705,12 +705,12 @@ namespace ZALDETIA.RemoteDataAccess
         /// </summary>
         public ReturnCodes SaveClient(ClientData updateClients, Guid UserID)
         {
-            // The save is repeated after a successful re-login. It assumes the LoginFailure
+            // The save is repeated after a successful re-login. It assumes the BadUserNameOrPassword
             // attempt stored nothing.
             ReturnCodes lrReturnCode = SaveClientP(updateClients, UserID);
 
             //The request must handle a retry for expired login credentials
-            if (lrReturnCode == ReturnCodes.LoginFailure)
+            if (lrReturnCode == ReturnCodes.BadUserNameOrPassword)
             {
                 lrReturnCode = LoginUser();
                 if (lrReturnCode == ReturnCodes.Success)
@@ -755,7 +755,7 @@ namespace ZALDETIA.RemoteDataAccess
             ReturnCodes lrReturnCode = GetClientListForContactInfoP(ContactInfo, ref ClientList);
 
             //The request must handle a retry for expired login credentials
-            if (lrReturnCode == ReturnCodes.LoginFailure)
+            if (lrReturnCode == ReturnCodes.BadUserNameOrPassword)
             {
                 lrReturnCode = LoginUser();
                 if (lrReturnCode == ReturnCodes.Success)
@@ -815,7 +815,7 @@ namespace ZALDETIA.RemoteDataAccess
                 ReturnCodes lReturnCode = this.GetAllWorkflowsP(ref alWorkflows, bCustomProcess);
 
                 //this specific request must handle a retry for expired login credentials
-                if (lReturnCode == ReturnCodes.LoginFailure)
+                if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
                 {
                     lReturnCode = LoginUser();
                     if (lReturnCode == ReturnCodes.Success)
@@ -864,7 +864,7 @@ namespace ZALDETIA.RemoteDataAccess
                 ReturnCodes lReturnCode = this.SaveWorkflowP(workflow, ref workflowID);
 
                 //this specific request must handle a retry for expired login credentials
-                if (lReturnCode == ReturnCodes.LoginFailure)
+                if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
                 {
                     lReturnCode = LoginUser();
                     if (lReturnCode == ReturnCodes.Success)
@@ -908,7 +908,7 @@ namespace ZALDETIA.RemoteDataAccess
                 ReturnCodes lReturnCode = this.DeleteWorkflowP(iWorkflowID);
 
                 //this specific request must handle a retry for expired login credentials
-                if (lReturnCode == ReturnCodes.LoginFailure)
+                if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
                 {
                     lReturnCode = LoginUser();
                     if (lReturnCode == ReturnCodes.Success)
@@ -950,7 +950,7 @@ namespace ZALDETIA.RemoteDataAccess
                 ReturnCodes lReturnCode = this.GetAllTasksP(ref alTasks, customProcess);
 
                 //this specific request must handle a retry for expired login credentials
-                if (lReturnCode == ReturnCodes.LoginFailure)
+                if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
                 {
                     lReturnCode = LoginUser();
                     if (lReturnCode == ReturnCodes.Success)
@@ -994,7 +994,7 @@ namespace ZALDETIA.RemoteDataAccess
                 ReturnCodes lReturnCode = this.SaveTaskP(oTask, ref taskID);
 
                 //this specific request must handle a retry for expired login credentials
-                if (lReturnCode == ReturnCodes.LoginFailure)
+                if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
                 {
                     lReturnCode = LoginUser();
                     if (lReturnCode == ReturnCodes.Success)
@@ -1040,7 +1040,7 @@ namespace ZALDETIA.RemoteDataAccess
             ReturnCodes lReturnCode = FillEnvironmentInfoP(ref ParadigmGuid);
 
             //this specific request must handle a retry for expired login credentials
-            if (lReturnCode == ReturnCodes.LoginFailure)
+            if (lReturnCode == ReturnCodes.BadUserNameOrPassword)
             {
                 lReturnCode = LoginUser();
                 if (lReturnCode == ReturnCodes.Success)

@@ -29,13 +29,13 @@ namespace ZALDETIA.RemoteDataAccess
                 // into this same instance.
                 alGroups = new WorkflowGroupList();
                 ReturnCodes code = GetAllWorkflowGroupsP(ref alGroups);
-                // Only USER_NEEDS_LOGIN triggers a retry, and only once. Any other failure code,
+                // Only InvalidSessionID triggers a retry, and only once. Any other failure code,
                 // or a failed login, is returned as is. The same pattern repeats in every public
                 // method below.
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = GetAllWorkflowGroupsP(ref alGroups);
                 }
                 return code;
@@ -49,12 +49,12 @@ namespace ZALDETIA.RemoteDataAccess
             SecureServices ss;
             int? siWSVersion10 = null;
             // When this returns false, code already holds the failure from obtaining the service.
-            // It is returned without any web call, and a USER_NEEDS_LOGIN code there also leads to
+            // It is returned without any web call, and an InvalidSessionID code there also leads to
             // the login retry.
             if (GetSecureServices(out ss, out siWSVersion10, out code))
             {
                 code = ss.GetAllWorkflowGroups(ref sGroups);
-                if (code == ReturnCodes.SUCCESS)
+                if (code == ReturnCodes.Success)
                 {
                     sGroups = DecompressData(sGroups);
                     alGroups.LoadSerialization(sGroups);
@@ -68,10 +68,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 ReturnCodes code = GetWorkflowGroupP(groupID, ref oGroup);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = GetWorkflowGroupP(groupID, ref oGroup);
                 }
                 return code;
@@ -90,7 +90,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetSecureServices(out ss, out siWSVersion10, out code))
             {
                 code = ss.GetWorkflowGroup(groupID, ref sGroup);
-                if (code == ReturnCodes.SUCCESS)
+                if (code == ReturnCodes.Success)
                 {
                     sGroup = DecompressData(sGroup);
                     oGroup.LoadSerialization(sGroup);
@@ -104,10 +104,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 ReturnCodes code = SaveWorkflowGroupP(oGroup, ref groupID);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = SaveWorkflowGroupP(oGroup, ref groupID);
                 }
                 return code;
@@ -136,10 +136,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 ReturnCodes code = GetCountTasksWithWorkflowGroupP(groupID, ref count);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = GetCountTasksWithWorkflowGroupP(groupID, ref count);
                 }
                 return code;
@@ -163,10 +163,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 ReturnCodes code = GetCountTasksWithTaskIDP(taskID, ref count);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = GetCountTasksWithTaskIDP(taskID, ref count);
                 }
                 return code;
@@ -190,12 +190,12 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 ReturnCodes code = DeleteWorkflowGroupP(groupID);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
                     // The delete is repeated only when the first attempt reported that login was
                     // needed, so it is not sent twice after a completed call.
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = DeleteWorkflowGroupP(groupID);
                 }
 
@@ -220,10 +220,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 ReturnCodes code = DeleteTaskP(taskID);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = DeleteTaskP(taskID);
                 }
                 return code;
@@ -247,10 +247,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 ReturnCodes code = FindWorkflowP(oQuote, ref oWorkflow);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = FindWorkflowP(oQuote, ref oWorkflow);
                 }
                 return code;
@@ -269,7 +269,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // sQuote carries the compressed quote to the service and comes back holding the
                 // matched workflow. It is decompressed only on success.
                 code = ss.FindWorkflow(ref sQuote);
-                if (code == ReturnCodes.SUCCESS)
+                if (code == ReturnCodes.Success)
                 {
                     sQuote = DecompressData(sQuote);
                     oWorkflow.LoadSerialization(sQuote);
@@ -283,10 +283,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 ReturnCodes code = SaveQuoteWFInfoP(quote);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = SaveQuoteWFInfoP(quote);
                 }
                 return code;
@@ -302,7 +302,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 string sQuote = CompressData(oQuote.GetSerialization(), ServiceType.SecureService, siWSVersion10);
                 code = ss.SaveQuoteWFInfo(ref sQuote);
-                if (code == ReturnCodes.SUCCESS)
+                if (code == ReturnCodes.Success)
                 {
                     // The service's response is parsed into a separate object first, so the
                     // caller's quote is changed only after a response has been loaded.
@@ -325,10 +325,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 ReturnCodes code = DeleteQuoteWFInfoP(quoteID);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = DeleteQuoteWFInfoP(quoteID);
                 }
                 return code;
@@ -353,10 +353,10 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 alQuotes = new QuoteWFInfoList();
                 ReturnCodes code = GetAllQuoteWFInfosP(ref alQuotes);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = GetAllQuoteWFInfosP(ref alQuotes);
                 }
                 return code;
@@ -372,7 +372,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetSecureServices(out ss, out siWSVersion10, out code))
             {
                 code = ss.GetAllQuoteWFInfos(ref sQuotes);
-                if (code == ReturnCodes.SUCCESS)
+                if (code == ReturnCodes.Success)
                 {
                     sQuotes = DecompressData(sQuotes);
                     alQuotes.LoadSerialization(sQuotes);
@@ -389,10 +389,10 @@ namespace ZALDETIA.RemoteDataAccess
                 // passed through unchanged.
                 alQuotes = new QuoteWFInfoList();
                 ReturnCodes code = GetQuoteWFInfosForUserP(userID, manufacturer, iStartIndex, iPageLength, eOption, ref alQuotes);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = GetQuoteWFInfosForUserP(userID, manufacturer, iStartIndex, iPageLength, eOption, ref alQuotes);
                 }
                 return code;
@@ -410,7 +410,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // The sort option is sent as its integer value, so the enum values must match the
                 // numbering the service expects.
                 code = ss.GetQuoteWFInfosForUser(userID, manufacturer, iStartIndex, iPageLength, (int)eOption, ref sQuotes);
-                if (code == ReturnCodes.SUCCESS)
+                if (code == ReturnCodes.Success)
                 {
                     sQuotes = DecompressData(sQuotes);
                     alQuotes.LoadSerialization(sQuotes);
@@ -426,10 +426,10 @@ namespace ZALDETIA.RemoteDataAccess
                 // alTasks is not reset here because the inner method creates a new list on every
                 // attempt.
                 ReturnCodes code = GetQuoteTasksForUserP(userID, manufacturer, groupIDs, bShowInactive, bShowFinished, iStartIndex, iPageLength, eOption, ref alTasks);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = GetQuoteTasksForUserP(userID, manufacturer, groupIDs, bShowInactive, bShowFinished, iStartIndex, iPageLength, eOption, ref alTasks);
                 }
                 return code;
@@ -449,7 +449,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // task list back, so sTasks is overwritten by the call.
                 sTasks = CompressData(BaseSerializationHelper.GetSerialization(groupIDs), ServiceType.SecureService, siWSVersion10);
                 code = ss.GetQuoteTasksForUser(userID, manufacturer, bShowInactive, bShowFinished, iStartIndex, iPageLength, (int)eOption, ref sTasks);
-                if (code == ReturnCodes.SUCCESS)
+                if (code == ReturnCodes.Success)
                 {
                     sTasks = DecompressData(sTasks);
                     alTasks.LoadSerialization(sTasks);
@@ -466,10 +466,10 @@ namespace ZALDETIA.RemoteDataAccess
                 // loads into the same list.
                 alTasks = new QuoteTaskList();
                 ReturnCodes code = GetCustomProcessQuoteTasksForUserP(userID, manufacturer, groupIDs, brandIDs, salesTerritories, ref alTasks);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = GetCustomProcessQuoteTasksForUserP(userID,
                             manufacturer, groupIDs, brandIDs, salesTerritories, ref alTasks);
                 }
@@ -492,7 +492,7 @@ namespace ZALDETIA.RemoteDataAccess
                 string brandXML = BaseSerializationHelper.GetSerialization(brandIDs);
                 string salesXML = BaseSerializationHelper.GetSerialization(salesTerritories);
                 code = ss.GetCustomProcessQuoteTasksForUser(userID, manufacturer, brandXML, salesXML, ref sTasks);
-                if (code == ReturnCodes.SUCCESS)
+                if (code == ReturnCodes.Success)
                 {
                     sTasks = DecompressData(sTasks);
                     alTasks.LoadSerialization(sTasks);
@@ -509,10 +509,10 @@ namespace ZALDETIA.RemoteDataAccess
                 // it empty rather than holding earlier contents.
                 alTasks = new QuoteTaskList();
                 ReturnCodes code = GetCustomProcessTasksForUserP(userID, manufacturer, groupIDs, ref alTasks);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = GetCustomProcessTasksForUserP(userID, manufacturer, groupIDs, ref alTasks);
                 }
                 return code;
@@ -531,7 +531,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // groupIDs reach the service only through sTasks, whose content the call replaces
                 // with the result.
                 code = ss.GetCustomProcessTasksForUser(userID, manufacturer, ref sTasks);
-                if (code == ReturnCodes.SUCCESS)
+                if (code == ReturnCodes.Success)
                 {
                     sTasks = DecompressData(sTasks);
                     alTasks.LoadSerialization(sTasks);
@@ -545,10 +545,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 ReturnCodes code = GetLineItemInfoP(gLineItemID, ref sLineItemNumber, ref sLineItemDesc, ref isLineItemChildLine);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = GetLineItemInfoP(gLineItemID, ref sLineItemNumber, ref sLineItemDesc, ref isLineItemChildLine);
 
                 }
@@ -585,7 +585,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // fields can then be added without changing the service method signature.
                 code = ss.GetLineItemInfoVersioned(input.GetSerialization(), out outputXml);
 
-                if (code == ReturnCodes.SUCCESS)
+                if (code == ReturnCodes.Success)
                 {
                     GetLineItemInfoOutputParams output = new GetLineItemInfoOutputParams();
                     output.LoadSerialization(outputXml);
@@ -604,10 +604,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 ReturnCodes code = GetNotificationsCountForUserP(out count);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = GetNotificationsCountForUserP(out count);
                 }
                 return code;
@@ -620,10 +620,10 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 alNotes = new NotificationList();
                 ReturnCodes code = GetNotificationsForUserP(userID, manufacturer, ref alNotes);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = GetNotificationsForUserP(userID, manufacturer, ref alNotes);
                 }
                 return code;
@@ -655,7 +655,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetSecureServices(out ss, out siWSVersion10, out code))
             {
                 code = ss.GetNotificationsForUser(userID, manufacturer, ref sNotes);
-                if (code == ReturnCodes.SUCCESS)
+                if (code == ReturnCodes.Success)
                 {
                     sNotes = DecompressData(sNotes);
                     alNotes.LoadSerialization(sNotes);
@@ -672,10 +672,10 @@ namespace ZALDETIA.RemoteDataAccess
                 // quote rather than the caller's earlier object.
                 oQuote = new QuoteWFInfo();
                 ReturnCodes code = GetQuoteWFInfoP(quoteID, ref oQuote);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = GetQuoteWFInfoP(quoteID, ref oQuote);
                 }
                 return code;
@@ -691,7 +691,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetSecureServices(out ss, out siWSVersion10, out code))
             {
                 code = ss.GetQuoteWFInfo(quoteID, ref sQuote);
-                if (code == ReturnCodes.SUCCESS)
+                if (code == ReturnCodes.Success)
                 {
                     sQuote = DecompressData(sQuote);
                     oQuote.LoadSerialization(sQuote);
@@ -707,10 +707,10 @@ namespace ZALDETIA.RemoteDataAccess
                 // The same date list is serialized again on a retry, because each attempt builds
                 // its payload from scratch.
                 ReturnCodes code = SaveWorkflowUnavailableDatesP(alDates, licenseID);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = SaveWorkflowUnavailableDatesP(alDates, licenseID);
                 }
                 return code;
@@ -760,10 +760,10 @@ namespace ZALDETIA.RemoteDataAccess
                 // alDates is passed through by reference to the inner method, which is responsible
                 // for filling it.
                 ReturnCodes code = GetWorkflowUnavailableDatesP(licenseID, ref alDates);
-                if (code == ReturnCodes.USER_NEEDS_LOGIN)
+                if (code == ReturnCodes.InvalidSessionID)
                 {
                     code = LoginUser();
-                    if (code == ReturnCodes.SUCCESS)
+                    if (code == ReturnCodes.Success)
                         code = GetWorkflowUnavailableDatesP(licenseID, ref alDates);
                 }
                 return code;

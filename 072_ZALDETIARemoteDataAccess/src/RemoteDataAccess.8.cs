@@ -45,7 +45,7 @@ namespace ZALDETIA.RemoteDataAccess
 			if(GetSecureServices(out secureServices, out DatabaseSchemaVersion, out returnCode))
 			{
 				returnCode = secureServices.GetWorkflowUnavailableDates(licenseID, ref XMLSerializedOutput);
-				if(returnCode == ReturnCodes.DataSucessfullyLoaded)
+				if(returnCode == ReturnCodes.Success)
 				{
 					// The reply is decompressed only on success. Failure codes return before any
 					// parsing is done.
@@ -78,12 +78,12 @@ namespace ZALDETIA.RemoteDataAccess
 			lock (this)
 			{
 				ReturnCodes rc = GetLicenseIDsForUserP(userID, applicationName, ref alLicenseIDs);
-				if(rc == ReturnCodes.WebLoggedOut)
+				if(rc == ReturnCodes.InvalidSessionID)
 				{
-					// Only one retry is made. If the second call also reports WebLoggedOut, that
+					// Only one retry is made. If the second call also reports InvalidSessionID, that
 					// code is returned to the caller as it is.
 					rc = LoginUser();
-					if(rc == ReturnCodes.LoginSuccessful)
+					if(rc == ReturnCodes.Success)
 						rc = GetLicenseIDsForUserP(userID, applicationName, ref alLicenseIDs);
 				}
 				return rc;
@@ -116,10 +116,10 @@ namespace ZALDETIA.RemoteDataAccess
 			lock (this)
 			{
 				ReturnCodes rc = GetLicenseIDForClientP(clientID, applicationName, ref licenseID);
-				if(rc == ReturnCodes.WebLoggedOut)
+				if(rc == ReturnCodes.InvalidSessionID)
 				{
 					rc = LoginUser();
-					if(rc == ReturnCodes.LoginSuccessful)
+					if(rc == ReturnCodes.Success)
 						rc = GetLicenseIDForClientP(clientID, applicationName, ref licenseID);
 				}
 				return rc;
@@ -147,10 +147,10 @@ namespace ZALDETIA.RemoteDataAccess
 			lock (this)
 			{
 				ReturnCodes rc = GetLicensedApplicationsP(ref alApplications);
-				if(rc == ReturnCodes.WebLoggedOut)
+				if(rc == ReturnCodes.InvalidSessionID)
 				{
 					rc = LoginUser();
-					if(rc == ReturnCodes.LoginSuccessful)
+					if(rc == ReturnCodes.Success)
 						rc = GetLicensedApplicationsP(ref alApplications);
 				}
 				return rc;
@@ -181,10 +181,10 @@ namespace ZALDETIA.RemoteDataAccess
 			lock (this)
 			{
 				ReturnCodes rc = GetLicensesP(ref alLicenses);
-				if(rc == ReturnCodes.WebLoggedOut)
+				if(rc == ReturnCodes.InvalidSessionID)
 				{
 					rc = LoginUser();
-					if(rc == ReturnCodes.LoginSuccessful)
+					if(rc == ReturnCodes.Success)
 						rc = GetLicensesP(ref alLicenses);
 				}
 				return rc;
@@ -214,10 +214,10 @@ namespace ZALDETIA.RemoteDataAccess
 			lock (this)
 			{
 				ReturnCodes rc = GetClientsToLicensesP(userID, ref alClientsToLicenses);
-				if(rc == ReturnCodes.WebLoggedOut)
+				if(rc == ReturnCodes.InvalidSessionID)
 				{
 					rc = LoginUser();
-					if(rc == ReturnCodes.LoginSuccessful)
+					if(rc == ReturnCodes.Success)
 						rc = GetClientsToLicensesP(userID, ref alClientsToLicenses);
 				}
 				return rc;
@@ -265,10 +265,10 @@ namespace ZALDETIA.RemoteDataAccess
 					// The retry reuses the same service proxy, so the new login session is
 					// expected to apply to this proxy as well.
 					returnCode = quoteService.UpdateProjectName(projectID, projectName, out success);
-					if(returnCode == ReturnCodes.WebLoggedOut)
+					if(returnCode == ReturnCodes.InvalidSessionID)
 					{
 						returnCode = LoginUser();
-						if(returnCode == ReturnCodes.LoginSuccessful)
+						if(returnCode == ReturnCodes.Success)
 							returnCode = quoteService.UpdateProjectName(projectID, projectName, out success);
 					}
 				}
@@ -295,16 +295,16 @@ namespace ZALDETIA.RemoteDataAccess
 				if(GetQuoteService(out quoteService, out DatabaseSchemaVersion, out returnCode))
 				{
 					returnCode = quoteService.LoadProjectQuestionsConfig(out psXMLSerialization);
-					if(returnCode == ReturnCodes.WebLoggedOut)
+					if(returnCode == ReturnCodes.InvalidSessionID)
 					{
 						returnCode = LoginUser();
-						if(returnCode == ReturnCodes.LoginSuccessful)
+						if(returnCode == ReturnCodes.Success)
 							returnCode = quoteService.LoadProjectQuestionsConfig(out psXMLSerialization);
 					}
 
-					// The serialization is parsed only on DataSucessfullyLoaded, so projConfigQ
+					// The serialization is parsed only on Success, so projConfigQ
 					// keeps its previous contents on any failure.
-					if(returnCode == ReturnCodes.DataSucessfullyLoaded)
+					if(returnCode == ReturnCodes.Success)
 						projConfigQ.LoadSerialization(psXMLSerialization);
 				}
 
@@ -336,10 +336,10 @@ namespace ZALDETIA.RemoteDataAccess
 					// The project is serialized again for each attempt, so the retry sends its
 					// current state.
 					returnCode = quoteService.AddOrSaveProject(project.GetSerialization(), out projectID, out lastServerUpdate, out success);
-					if(returnCode == ReturnCodes.WebLoggedOut)
+					if(returnCode == ReturnCodes.InvalidSessionID)
 					{
 						returnCode = LoginUser();
-						if(returnCode == ReturnCodes.LoginSuccessful)
+						if(returnCode == ReturnCodes.Success)
 							returnCode = quoteService.AddOrSaveProject(project.GetSerialization(), out projectID, out lastServerUpdate, out success);
 					}
 
@@ -373,16 +373,16 @@ namespace ZALDETIA.RemoteDataAccess
 					string psXMLSerialization;
 
 					returnCode = quoteService.LoadProject(projectID, out psXMLSerialization);
-					if(returnCode == ReturnCodes.WebLoggedOut)
+					if(returnCode == ReturnCodes.InvalidSessionID)
 					{
 						returnCode = LoginUser();
-						if(returnCode == ReturnCodes.LoginSuccessful)
+						if(returnCode == ReturnCodes.Success)
 							returnCode = quoteService.LoadProject(projectID, out psXMLSerialization);
 					}
 
 					// The project is parsed only after a successful load, so on failure the
 					// caller's object is left untouched.
-					if(returnCode == ReturnCodes.DataSucessfullyLoaded)
+					if(returnCode == ReturnCodes.Success)
 						project.LoadSerialization(psXMLSerialization);
 				}
 
@@ -417,10 +417,10 @@ namespace ZALDETIA.RemoteDataAccess
 				if(GetQuoteService(out quoteService, out DatabaseSchemaVersion, out returnCode))
 				{					
 					returnCode = quoteService.GetProjectLastServerUpdateAndHashcode(projectID, out lastUpdated, out hashCode, out success);
-					if(returnCode == ReturnCodes.WebLoggedOut)
+					if(returnCode == ReturnCodes.InvalidSessionID)
 					{
 						returnCode = LoginUser();
-						if(returnCode == ReturnCodes.LoginSuccessful)
+						if(returnCode == ReturnCodes.Success)
 							returnCode = quoteService.GetProjectLastServerUpdateAndHashcode(projectID, out lastUpdated, out hashCode, out success);
 					}
 				}
@@ -454,10 +454,10 @@ namespace ZALDETIA.RemoteDataAccess
 					if(DatabaseSchemaVersion < 2) // if first version only does not take opportinityID filter
 					{
 						returnCode = quoteService.GetProjectID(projectName, out projectID);
-						if(returnCode == ReturnCodes.WebLoggedOut)
+						if(returnCode == ReturnCodes.InvalidSessionID)
 						{
 							returnCode = LoginUser();
-							if(returnCode == ReturnCodes.LoginSuccessful)
+							if(returnCode == ReturnCodes.Success)
 								returnCode = quoteService.GetProjectID(projectName, out projectID);
 						}
 					}
@@ -476,14 +476,14 @@ namespace ZALDETIA.RemoteDataAccess
 						// the same values. The reply is read only when data was loaded, so
 						// projectID keeps its incoming value on failure.
 						returnCode = quoteService.GetProjectIDVersioned(inputParam.GetSerialization(), out xmlOutput);
-						if(returnCode == ReturnCodes.WebLoggedOut)
+						if(returnCode == ReturnCodes.InvalidSessionID)
 						{
 							returnCode = LoginUser();
-							if(returnCode == ReturnCodes.LoginSuccessful)
+							if(returnCode == ReturnCodes.Success)
 								returnCode = quoteService.GetProjectIDVersioned(inputParam.GetSerialization(), out xmlOutput);
 						}
 
-						if(returnCode == ReturnCodes.DataSucessfullyLoaded)
+						if(returnCode == ReturnCodes.Success)
 						{
 							GetProjectIDOutputParams outputParam = new GetProjectIDOutputParams();
 							outputParam.LoadSerialization(xmlOutput);
@@ -510,10 +510,10 @@ namespace ZALDETIA.RemoteDataAccess
 				if(GetQuoteService(out quoteService, out DatabaseSchemaVersion, out returnCode))
 				{
 					returnCode = quoteService.GetProjectName(projectID, out projectName);
-					if(returnCode == ReturnCodes.WebLoggedOut)
+					if(returnCode == ReturnCodes.InvalidSessionID)
 					{
 						returnCode = LoginUser();
-						if(returnCode == ReturnCodes.LoginSuccessful)
+						if(returnCode == ReturnCodes.Success)
 							returnCode = quoteService.GetProjectName(projectID, out projectName);
 					}
 				}
@@ -533,10 +533,10 @@ namespace ZALDETIA.RemoteDataAccess
 				if(GetQuoteService(out quoteService, out DatabaseSchemaVersion, out returnCode))
 				{
 					returnCode = quoteService.UnlockProject(projectID, out success);
-					if(returnCode == ReturnCodes.WebLoggedOut)
+					if(returnCode == ReturnCodes.InvalidSessionID)
 					{
 						returnCode = LoginUser();
-						if(returnCode == ReturnCodes.LoginSuccessful)
+						if(returnCode == ReturnCodes.Success)
 							returnCode = quoteService.UnlockProject(projectID, out success);
 					}
 				}
@@ -560,10 +560,10 @@ namespace ZALDETIA.RemoteDataAccess
 					// With stealLock set, the same arguments are sent again on the retry, so a
 					// retry after a login can take the lock again.
 					returnCode = quoteService.GetProjectLock(projectID, userID, stealLock, out tmpReason, out tmpPrevReason);
-					if(returnCode == ReturnCodes.WebLoggedOut)
+					if(returnCode == ReturnCodes.InvalidSessionID)
 					{
 						returnCode = LoginUser();
-						if(returnCode == ReturnCodes.LoginSuccessful)
+						if(returnCode == ReturnCodes.Success)
 							returnCode = quoteService.GetProjectLock(projectID, userID, stealLock, out tmpReason, out tmpPrevReason);
 					}
 
@@ -591,10 +591,10 @@ namespace ZALDETIA.RemoteDataAccess
 					// Reason is passed by ref, so the retry starts from whatever text the first
 					// call left in it.
 					returnCode = quoteService.GetQuoteLock(QuoteID, UserID, ref Reason);
-					if(returnCode == ReturnCodes.WebLoggedOut)
+					if(returnCode == ReturnCodes.InvalidSessionID)
 					{
 						returnCode = LoginUser();
-						if(returnCode == ReturnCodes.LoginSuccessful)
+						if(returnCode == ReturnCodes.Success)
 							returnCode = quoteService.GetQuoteLock(QuoteID, UserID, ref Reason);
 					}
 				}
@@ -614,10 +614,10 @@ namespace ZALDETIA.RemoteDataAccess
 				if(GetQuoteService(out quoteService, out DatabaseSchemaVersion, out returnCode))
 				{
 					returnCode = quoteService.GetQuoteUnLock(QuoteID, ref Success);
-					if(returnCode == ReturnCodes.WebLoggedOut)
+					if(returnCode == ReturnCodes.InvalidSessionID)
 					{
 						returnCode = LoginUser();
-						if(returnCode == ReturnCodes.LoginSuccessful)
+						if(returnCode == ReturnCodes.Success)
 							returnCode = quoteService.GetQuoteUnLock(QuoteID, ref Success);
 					}
 				}
@@ -631,9 +631,9 @@ namespace ZALDETIA.RemoteDataAccess
 			lock (this)
 			{
 				// This initial value is always overwritten by GetQuoteService's out parameter.
-				// Only DataSucessfullyLoaded counts as true, so the caller loses the specific
+				// Only Success counts as true, so the caller loses the specific
 				// failure code.
-				ReturnCodes returnCode = ReturnCodes.GeneralError;
+				ReturnCodes returnCode = ReturnCodes.SystemError;
 				QuoteService quoteService;
 				int? DatabaseSchemaVersion;
 
@@ -642,15 +642,15 @@ namespace ZALDETIA.RemoteDataAccess
 					// The retry repeats AddHistory and isUndo as they are, so a history entry can
 					// be written twice only if the first call actually ran on the server.
 					returnCode = quoteService.UpdateQuoteWorkflowStatus(QuoteID, WorkflowStatus, AddHistory, isUndo);
-					if(returnCode == ReturnCodes.WebLoggedOut)
+					if(returnCode == ReturnCodes.InvalidSessionID)
 					{
 						returnCode = LoginUser();
-						if(returnCode == ReturnCodes.LoginSuccessful)
+						if(returnCode == ReturnCodes.Success)
 							returnCode = quoteService.UpdateQuoteWorkflowStatus(QuoteID, WorkflowStatus, AddHistory, isUndo);
 					}
 				}
 
-				return (returnCode == ReturnCodes.DataSucessfullyLoaded);
+				return (returnCode == ReturnCodes.Success);
 			}
 		}
 
@@ -660,10 +660,10 @@ namespace ZALDETIA.RemoteDataAccess
 			// This wrapper takes no lock, unlike the licensing and project wrappers, so its calls
 			// are not serialized with them.
 			ReturnCodes returnCode = FillWorkflowInfoP(ref list, StatusIDs);
-			if(returnCode == ReturnCodes.WebLoggedOut)
+			if(returnCode == ReturnCodes.InvalidSessionID)
 			{
 				returnCode = LoginUser();
-				if (returnCode == ReturnCodes.LoginSuccessful)
+				if (returnCode == ReturnCodes.Success)
 					returnCode = FillWorkflowInfoP(ref list, StatusIDs);
 			}
 			return returnCode;
@@ -684,14 +684,14 @@ namespace ZALDETIA.RemoteDataAccess
 				// This method already logs in and retries once by itself, and FillWorkflowInfo
 				// retries again around it. A logged-out reply can therefore lead to up to two
 				// logins and three service calls.
-				if(returnCode == ReturnCodes.WebLoggedOut)
+				if(returnCode == ReturnCodes.InvalidSessionID)
 				{
 					returnCode = LoginUser();
-					if(returnCode == ReturnCodes.LoginSuccessful)
+					if(returnCode == ReturnCodes.Success)
 						returnCode = quoteService.LoadWorkflowInfo(ref XMLSerializedOutput, statusIDs);
 				}
 
-				if (returnCode == ReturnCodes.DataSucessfullyLoaded)
+				if (returnCode == ReturnCodes.Success)
 				{
 					XMLSerializedOutput = DecompressData(XMLSerializedOutput);
 					list.LoadSerialization(XMLSerializedOutput);
@@ -711,7 +711,7 @@ namespace ZALDETIA.RemoteDataAccess
 			QuoteService quoteService;
 			int? DatabaseSchemaVersion;
 
-			// There is no lock here, and the reply is parsed only after DataSucessfullyLoaded, so
+			// There is no lock here, and the reply is parsed only after Success, so
 			// on failure DealerPOs stays empty.
 			if(GetQuoteService(out quoteService, out DatabaseSchemaVersion, out returnCode))
 			{
@@ -725,14 +725,14 @@ namespace ZALDETIA.RemoteDataAccess
 				dealerPOsSerialization = CompressData(dealerPOsSerialization, ServiceType.QuoteService, DatabaseSchemaVersion);
 
 				returnCode = quoteService.GetDealerVendorPOData(GeneratePOs, QuoteID, ref dealerPOsSerialization);
-				if(returnCode == ReturnCodes.WebLoggedOut)
+				if(returnCode == ReturnCodes.InvalidSessionID)
 				{
 					returnCode = LoginUser();
-					if(returnCode == ReturnCodes.LoginSuccessful)
+					if(returnCode == ReturnCodes.Success)
 						returnCode = quoteService.GetDealerVendorPOData(GeneratePOs, QuoteID, ref dealerPOsSerialization);
 				}
 
-				if(returnCode == ReturnCodes.DataSucessfullyLoaded)
+				if(returnCode == ReturnCodes.Success)
 				{
 					dealerPOsSerialization = DecompressData(dealerPOsSerialization);
 
@@ -748,10 +748,10 @@ namespace ZALDETIA.RemoteDataAccess
 			// An out parameter is passed to a ref argument, so the caller's list is always
 			// replaced, even when the call fails.
 			ReturnCodes returnCode = GetDeferredConversionDataP(out deferredConversionData);
-			if(returnCode == ReturnCodes.WebLoggedOut)
+			if(returnCode == ReturnCodes.InvalidSessionID)
 			{
 				returnCode = LoginUser();
-				if (returnCode == ReturnCodes.LoginSuccessful)
+				if (returnCode == ReturnCodes.Success)
 					returnCode = GetDeferredConversionDataP(out deferredConversionData);
 			}
 			return returnCode;
@@ -772,7 +772,7 @@ namespace ZALDETIA.RemoteDataAccess
 
 				// The reply is loaded as it comes, without DecompressData, unlike the other list
 				// loads in this class.
-				if (returnCode == ReturnCodes.DataSucessfullyLoaded)
+				if (returnCode == ReturnCodes.Success)
 				{
 					dcDataList.LoadSerialization(XMLSerializedOutput);
 					// The items are copied into the fresh out list, so a failed retry still leaves
@@ -791,10 +791,10 @@ namespace ZALDETIA.RemoteDataAccess
 			// This wrapper takes no lock. The retry calls the private method again after the
 			// login.
 			ReturnCodes returnCode = DealerCallBackNeedsQuestionP(DealerVendorID, ref bRequired, DealerCallBackQuestionFrequency);
-			if(returnCode == ReturnCodes.WebLoggedOut)
+			if(returnCode == ReturnCodes.InvalidSessionID)
 			{
 				returnCode = LoginUser();
-				if(returnCode == ReturnCodes.LoginSuccessful)
+				if(returnCode == ReturnCodes.Success)
 					returnCode = DealerCallBackNeedsQuestionP(DealerVendorID, ref bRequired, DealerCallBackQuestionFrequency);
 			}
 			return returnCode;
@@ -817,10 +817,10 @@ namespace ZALDETIA.RemoteDataAccess
 		public ReturnCodes DealerCallBackSaveResponse(int DealerVendorID, bool Response)
 		{
 			ReturnCodes returnCode = DealerCallBackSaveResponseP(DealerVendorID, Response);
-			if(returnCode == ReturnCodes.WebLoggedOut)
+			if(returnCode == ReturnCodes.InvalidSessionID)
 			{
 				returnCode = LoginUser();
-				if(returnCode == ReturnCodes.LoginSuccessful)
+				if(returnCode == ReturnCodes.Success)
 					returnCode = DealerCallBackSaveResponseP(DealerVendorID, Response);
 			}
 			return returnCode;
@@ -851,10 +851,10 @@ namespace ZALDETIA.RemoteDataAccess
 			// gets back the list it passed in.
 			installCharges = new InstallationChargeList();
 			ReturnCodes returnCode = GetInstallationChargesAllP(ref installCharges, licenseID, useLicenseFiltering, clientID, chargeName);
-			if (returnCode == ReturnCodes.WebLoggedOut)
+			if (returnCode == ReturnCodes.InvalidSessionID)
 			{
 				returnCode = LoginUser ();
-				if (returnCode == ReturnCodes.LoginSuccessful)
+				if (returnCode == ReturnCodes.Success)
 					returnCode = GetInstallationChargesAllP(ref installCharges, licenseID, useLicenseFiltering, clientID, chargeName);
 			}
 			return returnCode;
@@ -888,7 +888,7 @@ namespace ZALDETIA.RemoteDataAccess
 					
 					string outputParam;
 					returnCode = secureServices.GetInstallationChargesAllVersioned(inputParam.GetSerialization(), out outputParam);
-					if(returnCode == ReturnCodes.DataSucessfullyLoaded)
+					if(returnCode == ReturnCodes.Success)
 					{
 						GetInstallationChargesAllOutputParams outputParamObj = new GetInstallationChargesAllOutputParams();
 						outputParamObj.LoadSerialization(outputParam);
@@ -901,7 +901,7 @@ namespace ZALDETIA.RemoteDataAccess
 
 				// An empty payload with a success code is skipped, because decompressing or
 				// parsing it would fail. The list stays empty.
-				if (returnCode == ReturnCodes.DataSucessfullyLoaded && ! string.IsNullOrEmpty(xmlSerializedOutput))
+				if (returnCode == ReturnCodes.Success && ! string.IsNullOrEmpty(xmlSerializedOutput))
 				{
 					xmlSerializedOutput = DecompressData(xmlSerializedOutput);
 					installCharges.LoadSerialization(xmlSerializedOutput);
@@ -916,10 +916,10 @@ namespace ZALDETIA.RemoteDataAccess
 			// filled.
 			List = new InstallationCategoryList();
 			ReturnCodes returnCode = GetInstallationCategoriesP(ref List, loadCharges, licenseID, useLicenseFiltering, clientIDFilters, categoryName);
-			if (returnCode == ReturnCodes.WebLoggedOut)
+			if (returnCode == ReturnCodes.InvalidSessionID)
 			{
 				returnCode = LoginUser ();
-				if (returnCode == ReturnCodes.LoginSuccessful)
+				if (returnCode == ReturnCodes.Success)
 					returnCode = GetInstallationCategoriesP(ref List, loadCharges, licenseID, useLicenseFiltering, clientIDFilters, categoryName);
 			}
 			return returnCode;
@@ -951,7 +951,7 @@ namespace ZALDETIA.RemoteDataAccess
 
 					string outputParam;
 					returnCode = secureServices.GetInstallationCategoriesVersioned(inputParam.GetSerialization(), out outputParam);
-					if(returnCode == ReturnCodes.DataSucessfullyLoaded)
+					if(returnCode == ReturnCodes.Success)
 					{
 						GetInstallationCategoriesOutputParams outputParamObj = new GetInstallationCategoriesOutputParams();
 						outputParamObj.LoadSerialization(outputParam);
@@ -961,7 +961,7 @@ namespace ZALDETIA.RemoteDataAccess
 					}
 				}
 
-				if (returnCode == ReturnCodes.DataSucessfullyLoaded  && ! string.IsNullOrEmpty(XMLSerializedOutput))
+				if (returnCode == ReturnCodes.Success  && ! string.IsNullOrEmpty(XMLSerializedOutput))
 				{
 					XMLSerializedOutput = DecompressData(XMLSerializedOutput);
 					List.LoadSerialization(XMLSerializedOutput);

@@ -81,12 +81,12 @@ namespace ZALDETIA.RemoteDataAccess
         public WeltaRia.WebCommon.ReturnCodes InstallationCategoriesDelete(ZALDETIA.CommonLibrary.InstallationCategoryList deletedCategories)
         {
             WeltaRia.WebCommon.ReturnCodes rc = InstallationCategoriesDeleteP(deletedCategories);
-            // Only PASSWORDEXPIRED triggers the re-login. The second attempt's code is returned
-            // even if it is PASSWORDEXPIRED again, so this never loops.
-            if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+            // Only PasswordExpired triggers the re-login. The second attempt's code is returned
+            // even if it is PasswordExpired again, so this never loops.
+            if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
             {
                 rc = LoginUser();
-                if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                     rc = InstallationCategoriesDeleteP(deletedCategories);
             }
             return rc;
@@ -109,10 +109,10 @@ namespace ZALDETIA.RemoteDataAccess
         public WeltaRia.WebCommon.ReturnCodes SaveInstallationCategoryList(ZALDETIA.CommonLibrary.InstallationCategoryList installCategories)
         {
             WeltaRia.WebCommon.ReturnCodes rc = SaveInstallationCategoryListP(installCategories);
-            if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+            if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
             {
                 rc = LoginUser();
-                if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                     rc = SaveInstallationCategoryListP(installCategories);
             }
             return rc;
@@ -131,10 +131,10 @@ namespace ZALDETIA.RemoteDataAccess
         public WeltaRia.WebCommon.ReturnCodes DeleteInstallationCharges(ZALDETIA.CommonLibrary.InstallationChargeList deletedCharges)
         {
             WeltaRia.WebCommon.ReturnCodes rc = DeleteInstallationChargesP(deletedCharges);
-            if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+            if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
             {
                 rc = LoginUser();
-                if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                     rc = DeleteInstallationChargesP(deletedCharges);
             }
             return rc;
@@ -153,10 +153,10 @@ namespace ZALDETIA.RemoteDataAccess
         public WeltaRia.WebCommon.ReturnCodes SaveInstallationCharges(ZALDETIA.CommonLibrary.InstallationChargeList installCharges)
         {
             WeltaRia.WebCommon.ReturnCodes rc = SaveInstallationChargesP(installCharges);
-            if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+            if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
             {
                 rc = LoginUser();
-                if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                     rc = SaveInstallationChargesP(installCharges);
             }
             return rc;
@@ -175,10 +175,10 @@ namespace ZALDETIA.RemoteDataAccess
         public WeltaRia.WebCommon.ReturnCodes FillCustomSetupCharges(ref ZALDETIA.CommonLibrary.CustomSetupChargeList listCustomSetupCharges)
         {
             WeltaRia.WebCommon.ReturnCodes rc = FillCustomSetupChargesP(ref listCustomSetupCharges);
-            if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+            if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
             {
                 rc = LoginUser();
-                if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                     rc = FillCustomSetupChargesP(ref listCustomSetupCharges);
             }
             return rc;
@@ -199,7 +199,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (this.GetSecureServices(out oSecureService, out ver, out rc))
             {
                 rc = oSecureService.GetCustomSetupCharges(ref strCustomSetupCharges);
-                if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                 {
                     // The service sends this payload compressed. It must be decompressed before
                     // LoadSerialization, which expects the plain serialized form.
@@ -213,10 +213,10 @@ namespace ZALDETIA.RemoteDataAccess
         public WeltaRia.WebCommon.ReturnCodes FillExcludedDates(ref ZALDETIA.CommonLibrary.ExcludedDatesList alExcludedDatesList)
         {
             WeltaRia.WebCommon.ReturnCodes rc = FillExcludedDatesP(ref alExcludedDatesList);
-            if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+            if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
             {
                 rc = LoginUser();
-                if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                     rc = FillExcludedDatesP(ref alExcludedDatesList);
             }
             return rc;
@@ -235,7 +235,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (this.GetSecureServices(out oSecureService, out ver, out rc))
             {
                 rc = oSecureService.GetExcludeDays(ref strExcludedDates);
-                if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                 {
                     strExcludedDates = DecompressData(strExcludedDates);
                     alExcludedDatesList.LoadSerialization(strExcludedDates);
@@ -247,10 +247,10 @@ namespace ZALDETIA.RemoteDataAccess
         public WeltaRia.WebCommon.ReturnCodes GetCenterpointPasswordFromServer(out string password)
         {
             WeltaRia.WebCommon.ReturnCodes rc = GetCenterpointPasswordFromServerP(out password);
-            if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+            if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
             {
                 rc = LoginUser();
-                if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                     rc = GetCenterpointPasswordFromServerP(out password);
             }
             return rc;
@@ -263,10 +263,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 WeltaRia.WebCommon.ReturnCodes rc = FillShippingBranches(ref alList);
-                if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
                 {
                     rc = LoginUser();
-                    if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                    if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                         rc = FillShippingBranches(ref alList);
                 }
                 return rc;
@@ -294,10 +294,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 WeltaRia.WebCommon.ReturnCodes rc = FillGroups(ref oA, UserID, Password);
-                if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
                 {
                     rc = LoginUser();
-                    if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                    if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                         rc = FillGroups(ref oA, UserID, Password);
                 }
                 return rc;
@@ -310,10 +310,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 WeltaRia.WebCommon.ReturnCodes rc = FillUserDiscounts(ref ClientDiscounts, ref AddrDiscounts, ref Buckets, UserID, Password, ClientID, vendor);
-                if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
                 {
                     rc = LoginUser();
-                    if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                    if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                         rc = FillUserDiscounts(ref ClientDiscounts, ref AddrDiscounts, ref Buckets, UserID, Password, ClientID, vendor);
                 }
                 return rc;
@@ -383,10 +383,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 WeltaRia.WebCommon.ReturnCodes rc = this.GetPKTypeP(VersionID, ref ret);
-                if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
                 {
                     rc = LoginUser();
-                    if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                    if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                         GetPKTypeP(VersionID, ref ret);
                 }
             }
@@ -435,12 +435,12 @@ namespace ZALDETIA.RemoteDataAccess
                                       ref PKType);
 
 
-                if (ret == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (ret == WeltaRia.WebCommon.ReturnCodes.Success)
                     pkTypes = (ZALDETIA.CommonLibrary.PKTypes)PKType;
             }
             // Last resort: if neither path succeeded, a quote service that was obtained but
             // reported no version is tried anyway.
-            if (ret != WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+            if (ret != WeltaRia.WebCommon.ReturnCodes.Success)
             {
                 // The fallback runs only when the version is unknown (null). A known version below
                 // 13 already went the autoloader way and is not retried here.
@@ -469,10 +469,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 WeltaRia.WebCommon.ReturnCodes rc = this.GetCurrentPKVersionP(ref pkVersion, configuratorID, brandList);
-                if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
                 {
                     rc = LoginUser();
-                    if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                    if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                         rc = this.GetCurrentPKVersionP(ref pkVersion, configuratorID, brandList);
                 }
                 return rc;
@@ -536,7 +536,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (this.GetSecureServices(out oSecureService, out ver, out rc))
             {
                 rc = oSecureService.GetShippingBranches(ref strShippingBranches);
-                if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                 {
                     strShippingBranches = DecompressData(strShippingBranches);
                     alList.LoadSerialization(strShippingBranches);
@@ -557,7 +557,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (this.GetSecureServices(out oSecureService, out ver, out rc))
             {
                 rc = oSecureService.GetShippingZones(ref strShippingZones);
-                if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                 {
                     strShippingZones = DecompressData(strShippingZones);
                     alList.LoadSerialization(strShippingZones);
@@ -578,7 +578,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (this.GetSecureServices(out oSecureService, out ver, out rc))
             {
                 rc = oSecureService.GetShippingMethods(ref strShippingMethods);
-                if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                 {
                     strShippingMethods = DecompressData(strShippingMethods);
                     alList.LoadSerialization(strShippingMethods);
@@ -673,10 +673,10 @@ namespace ZALDETIA.RemoteDataAccess
                 // The out dictionaries are assigned by each attempt, so after a retry they hold
                 // only the second attempt's results.
                 ReturnCodes rc = FillPreferencesGlobalChanges(ref oA, UserID, Password, out prefs, out globalChanges, out prefsLastUpdated, out globalChangesLastUpdated);
-                if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
                 {
                     rc = LoginUser();
-                    if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                    if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                         rc = FillPreferencesGlobalChanges(ref oA, UserID, Password, out prefs, out globalChanges, out prefsLastUpdated, out globalChangesLastUpdated);
                 }
                 return rc;
@@ -688,10 +688,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 WeltaRia.WebCommon.ReturnCodes rc = this.UserLastUpdate(ref  lastupdate, progress);
-                if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
                 {
                     rc = LoginUser();
-                    if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                    if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                         rc = this.UserLastUpdate(ref lastupdate, progress);
                 }
                 return rc;
@@ -705,10 +705,10 @@ namespace ZALDETIA.RemoteDataAccess
         public WeltaRia.WebCommon.ReturnCodes SavePreferences(ZALDETIA.CommonLibrary.Preferences.clsPreferencesList alPref)
         {
             WeltaRia.WebCommon.ReturnCodes rc = SavePreferencesP(alPref);
-            if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+            if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
             {
                 rc = LoginUser();
-                if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                 rc = SavePreferencesP(alPref);
             }
             return rc;
@@ -723,10 +723,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 DateTime lastupdate = DateTime.MinValue;
-                if (this.UserQuotePrintHeaderLastUpdate(ref lastupdate) == ReturnCodes.PASSWORDEXPIRED)
+                if (this.UserQuotePrintHeaderLastUpdate(ref lastupdate) == ReturnCodes.PasswordExpired)
                 {
                     ReturnCodes rc = this.LoginUser();
-                    if (rc == ReturnCodes.SUCCESS)
+                    if (rc == ReturnCodes.Success)
                         this.UserQuotePrintHeaderLastUpdate(ref lastupdate);
                 }
                 return lastupdate;
@@ -738,10 +738,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 var rc = this.FillQuotePrintHeadersP(ref quotePrintHeaders);
-                if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
                 {
                     rc = LoginUser();
-                    if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                    if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                         rc = this.FillQuotePrintHeadersP(ref quotePrintHeaders);
                 }
                 return rc;
@@ -766,7 +766,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // Asks for the current user's headers; the true flag is passed through to the
                 // service as given.
                 rc = oSecureServices.GetQuotePrintHeaders(oUser.UserID, true, ref data);
-                if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                 {
                     var headers = this.DecompressData(data);
                     quotePrintHeaders.LoadSerialization(headers);
@@ -789,7 +789,7 @@ namespace ZALDETIA.RemoteDataAccess
                 // The server string must match "yyyy-MM-dd HH:mm:ss" exactly, with a 24-hour clock
                 // and no fraction or zone. Any other form throws FormatException out of this
                 // method. The result has DateTimeKind.Unspecified.
-                if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                     serverTimeStamp = DateTime.ParseExact(xmlTimeStamp, "yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture);
             }
             return (rc);
@@ -800,10 +800,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 WeltaRia.WebCommon.ReturnCodes rc = this.GetServerTimeStampP(ref serverTimeStamp);
-                if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
                 {
                     rc = LoginUser();
-                    if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                    if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                         rc = this.GetServerTimeStampP(ref serverTimeStamp);
                 }
 
@@ -826,7 +826,7 @@ namespace ZALDETIA.RemoteDataAccess
                     rc = oSecureServices.GetQuoteLastUpdated(QuoteID, ref xmlLastUpdated);
                     // Same exact timestamp format as the server timestamp: any mismatch throws,
                     // and LastUpdated changes only on success.
-                    if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                    if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                         LastUpdated = DateTime.ParseExact(xmlLastUpdated, "yyyy-MM-dd HH:mm:ss", System.Globalization.CultureInfo.InvariantCulture);
                 }
                 return (rc);
@@ -837,10 +837,10 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 WeltaRia.WebCommon.ReturnCodes rc = this.GetQuoteLastUpdatedP(QuoteID, ref LastUpdated);
-                if (rc == WeltaRia.WebCommon.ReturnCodes.PASSWORDEXPIRED)
+                if (rc == WeltaRia.WebCommon.ReturnCodes.PasswordExpired)
                 {
                     rc = LoginUser();
-                    if (rc == WeltaRia.WebCommon.ReturnCodes.SUCCESS)
+                    if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                         rc = this.GetQuoteLastUpdatedP(QuoteID, ref LastUpdated);
                 }
 

@@ -142,21 +142,21 @@ namespace ZALDETIA.RemoteDataAccess
                     var discounts = new GetDiscountsInputParams(ClientID, vendorID);
                     string zippedDiscounts = "";
                     retCode = oS.GetDiscountsVersioned(discounts.GetSerialization(), out zippedDiscounts);
-                    if (retCode == WebCommon.ReturnCodes.AUTHENTICATION_ERROR)
+                    if (retCode == WebCommon.ReturnCodes.BadUserNameOrPassword)
                     {
                         retCode = LoginUser();
-                        if (retCode == WebCommon.ReturnCodes.SUCCESS)
+                        if (retCode == WebCommon.ReturnCodes.Success)
                         {
                             retCode = oS.GetDiscountsVersioned(discounts.GetSerialization(), out zippedDiscounts);
                         }
                     }
-                    if (retCode == WebCommon.ReturnCodes.SUCCESS)
+                    if (retCode == WebCommon.ReturnCodes.Success)
                     {
                         Discounts = new GetDiscountsOutput(zippedDiscounts).DiscountsXML;
                     }
                 }
 
-                if (retCode == WebCommon.ReturnCodes.SUCCESS)
+                if (retCode == WebCommon.ReturnCodes.Success)
                 {
                     Discounts = DecompressData(Discounts);
                     XmlDocument oXML = new XmlDocument();
@@ -182,7 +182,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetSecureServices(out oS, out iVersion, out retCode))
             {
                 retCode = oS.GetAllReports(ref ReportsXML);
-                if (retCode == WebCommon.ReturnCodes.SUCCESS)
+                if (retCode == WebCommon.ReturnCodes.Success)
                 {
                     ReportsXML = DecompressData(ReportsXML);
                 }
@@ -193,10 +193,10 @@ namespace ZALDETIA.RemoteDataAccess
         public WebCommon.ReturnCodes ObtainStockUnitUnitConfiguration(int SKUID, out string UnitConfiguration, out int Version, out string HashCode, out int HashCodeCheckDigit, bool DecompressData)
         {
             WebCommon.ReturnCodes retCode = ObtainStockUnitUnitConfigurationP(SKUID, out UnitConfiguration, out Version, out HashCode, out HashCodeCheckDigit, DecompressData);
-            if (retCode == WebCommon.ReturnCodes.AUTHENTICATION_ERROR)
+            if (retCode == WebCommon.ReturnCodes.BadUserNameOrPassword)
             {
                 retCode = LoginUser();
-                if (retCode == WebCommon.ReturnCodes.SUCCESS)
+                if (retCode == WebCommon.ReturnCodes.Success)
                 {
                     retCode = ObtainStockUnitUnitConfigurationP(SKUID, out UnitConfiguration, out Version, out HashCode, out HashCodeCheckDigit, DecompressData);
                 }
@@ -217,7 +217,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 string szBaseConfig;
                 retCode = oQS.ObtainStockUnitUnitConfiguration(SKUID, out szBaseConfig, out Version, out HashCode, out HashCodeCheckDigit);
-                if (retCode == WebCommon.ReturnCodes.SUCCESS)
+                if (retCode == WebCommon.ReturnCodes.Success)
                 {
                     if (DecompressData == true)
                     {
@@ -243,21 +243,21 @@ namespace ZALDETIA.RemoteDataAccess
                 Guid[] arrIdsSent = null;
                 MemoryStream stream = new MemoryStream();
                 retCode = oQS.InitializeUnitConfigurationHashCodes(ref arrIdsSent, alList.GetSerialization(), UserID, MachineID);
-                if (((retCode == WebCommon.ReturnCodes.SUCCESS) && (arrIdsSent != null)) && (arrIdsSent.Length > 0))
+                if (((retCode == WebCommon.ReturnCodes.Success) && (arrIdsSent != null)) && (arrIdsSent.Length > 0))
                 {
                     string szRetData = "";
                     for (int i = 0; i < arrIdsSent.Length; i++)
                     {
                         szRetData = "";
                         retCode = oQS.GetCompressedQuotePackage(arrIdsSent[i], UserID, MachineID, Guid.Empty, ref szRetData);
-                        if (retCode != WebCommon.ReturnCodes.SUCCESS)
+                        if (retCode != WebCommon.ReturnCodes.Success)
                         {
                             break;
                         }
                         byte[] buffer = Convert.FromBase64String(szRetData);
                         stream.Write(buffer, 0, buffer.Length);
                     }
-                    if (retCode == WebCommon.ReturnCodes.SUCCESS)
+                    if (retCode == WebCommon.ReturnCodes.Success)
                     {
                         byte[] ret = stream.ToArray();
                         str = DecompressData(ret);
@@ -280,21 +280,21 @@ namespace ZALDETIA.RemoteDataAccess
                 Guid[] arrIdsSent = null;
                 MemoryStream stream = new MemoryStream();
                 retCode = oQS.InitializeUnitDrawingHashCodes(ref arrIdsSent, alList.GetSerialization(), UserID, MachineID);
-                if (((retCode == WebCommon.ReturnCodes.SUCCESS) && (arrIdsSent != null)) && (arrIdsSent.Length > 0))
+                if (((retCode == WebCommon.ReturnCodes.Success) && (arrIdsSent != null)) && (arrIdsSent.Length > 0))
                 {
                     string szRetData = "";
                     for (int i = 0; i < arrIdsSent.Length; i++)
                     {
                         szRetData = "";
                         retCode = oQS.GetCompressedQuotePackage(arrIdsSent[i], UserID, MachineID, Guid.Empty, ref szRetData);
-                        if (retCode != WebCommon.ReturnCodes.SUCCESS)
+                        if (retCode != WebCommon.ReturnCodes.Success)
                         {
                             break;
                         }
                         byte[] buffer = Convert.FromBase64String(szRetData);
                         stream.Write(buffer, 0, buffer.Length);
                     }
-                    if (retCode == WebCommon.ReturnCodes.SUCCESS)
+                    if (retCode == WebCommon.ReturnCodes.Success)
                     {
                         byte[] ret = stream.ToArray();
                         str = DecompressData(ret);
@@ -317,21 +317,21 @@ namespace ZALDETIA.RemoteDataAccess
                 Guid[] arrIdsSent = null;
                 MemoryStream stream = new MemoryStream();
                 retCode = oQS.InitializeLineItemMasterHashCodes(ref arrIdsSent, UserID, MachineID, QuoteID);
-                if (((retCode == WebCommon.ReturnCodes.SUCCESS) && (arrIdsSent != null)) && (arrIdsSent.Length > 0))
+                if (((retCode == WebCommon.ReturnCodes.Success) && (arrIdsSent != null)) && (arrIdsSent.Length > 0))
                 {
                     string szRetData = "";
                     for (int i = 0; i < arrIdsSent.Length; i++)
                     {
                         szRetData = "";
                         retCode = oQS.GetCompressedQuotePackage(arrIdsSent[i], UserID, MachineID, QuoteID, ref szRetData);
-                        if (retCode != WebCommon.ReturnCodes.SUCCESS)
+                        if (retCode != WebCommon.ReturnCodes.Success)
                         {
                             break;
                         }
                         byte[] buffer = Convert.FromBase64String(szRetData);
                         stream.Write(buffer, 0, buffer.Length);
                     }
-                    if (retCode == WebCommon.ReturnCodes.SUCCESS)
+                    if (retCode == WebCommon.ReturnCodes.Success)
                     {
                         byte[] ret = stream.ToArray();
                         str = DecompressData(ret);
@@ -382,7 +382,7 @@ namespace ZALDETIA.RemoteDataAccess
             {
                 string reportSetting = null;
                 retCode = oS.GetClientsToReportsAssociationSetting(out reportSetting);
-                if (retCode == WebCommon.ReturnCodes.SUCCESS)
+                if (retCode == WebCommon.ReturnCodes.Success)
                 {
                     reportSetting = DecompressData(reportSetting);
                     reportAssoications.LoadSerialization(reportSetting);
@@ -400,7 +400,7 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetSecureServices(out oS, out iVersion, out retCode))
             {
                 retCode = oS.GetClientsToReports(ref ReportsXML, ClientID);
-                if (retCode == WebCommon.ReturnCodes.SUCCESS)
+                if (retCode == WebCommon.ReturnCodes.Success)
                 {
                     ReportsXML = DecompressData(ReportsXML);
                 }
@@ -417,10 +417,10 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetQuoteService(out oQS, out iVersion, out retCode))
             {
                 retCode = oQS.DuplicatePONumber(PONumber, ClientID, ref bResult);
-                if (retCode == WebCommon.ReturnCodes.AUTHENTICATION_ERROR)
+                if (retCode == WebCommon.ReturnCodes.BadUserNameOrPassword)
                 {
                     retCode = LoginUser();
-                    if (retCode == WebCommon.ReturnCodes.SUCCESS)
+                    if (retCode == WebCommon.ReturnCodes.Success)
                     	{
                             oQS.ZALDETIASoapHeaderValue = new sQuote.ZALDETIASoapHeader();
                             oQS.ZALDETIASoapHeaderValue.SessionID = oUser.SessionCookie.SessionID;
@@ -440,10 +440,10 @@ namespace ZALDETIA.RemoteDataAccess
             if (GetQuoteService(out oQS, out iVersion, out retCode))
             {
                 retCode = oQS.DuplicatePONumberWithOrder(PONumber, ClientID, QuoteNumber, ref bResult);
-                if (retCode == WebCommon.ReturnCodes.AUTHENTICATION_ERROR)
+                if (retCode == WebCommon.ReturnCodes.BadUserNameOrPassword)
                 {
                     retCode = LoginUser();
-                    if (retCode == WebCommon.ReturnCodes.SUCCESS)
+                    if (retCode == WebCommon.ReturnCodes.Success)
                     {
                         oQS.ZALDETIASoapHeaderValue = new sQuote.ZALDETIASoapHeader();
                         oQS.ZALDETIASoapHeaderValue.SessionID = oUser.SessionCookie.SessionID;
@@ -477,10 +477,10 @@ namespace ZALDETIA.RemoteDataAccess
                                                   PackingChargeInHandling,
                                                   PackingChargeUseQuantity,
                                                   out ExceedsCreditLimit);
-                if (retCode == WebCommon.ReturnCodes.AUTHENTICATION_ERROR)
+                if (retCode == WebCommon.ReturnCodes.BadUserNameOrPassword)
                 {
                     retCode = LoginUser();
-                    if (retCode == WebCommon.ReturnCodes.SUCCESS)
+                    if (retCode == WebCommon.ReturnCodes.Success)
                     {
                         retCode = oQS.WillQuoteExceedClientCreditLimit(ClientID,
                                                   QuoteID,
@@ -511,7 +511,7 @@ namespace ZALDETIA.RemoteDataAccess
                 if (iVersion < 8)
                 {
                     retCode = oS.GetUserGroups(ref _Groups, UserID, Password);
-                    if (retCode == WebCommon.ReturnCodes.SUCCESS)
+                    if (retCode == WebCommon.ReturnCodes.Success)
                     {
                         foreach (CommonLibrary.Group _Group in _Groups)
                         {
@@ -528,10 +528,10 @@ namespace ZALDETIA.RemoteDataAccess
                 else
                 {
                     retCode = DoFillGroups(ref oA, oS);
-                    if (retCode == WebCommon.ReturnCodes.AUTHENTICATION_ERROR)
+                    if (retCode == WebCommon.ReturnCodes.BadUserNameOrPassword)
                     {
                         retCode = LoginUser();
-                        if (retCode == WebCommon.ReturnCodes.SUCCESS)
+                        if (retCode == WebCommon.ReturnCodes.Success)
                         {
                             retCode = DoFillGroups(ref oA, oS);
                         }
@@ -545,7 +545,7 @@ namespace ZALDETIA.RemoteDataAccess
         {
             string zippedGroups = "";
             WebCommon.ReturnCodes retCode = secureservices.GetUserGroupsVersioned("", out zippedGroups);
-            if (retCode == WebCommon.ReturnCodes.SUCCESS)
+            if (retCode == WebCommon.ReturnCodes.Success)
             {
                 GetUserGroupsOutput result = new GetUserGroupsOutput(zippedGroups);
                 userGroups = new GroupList();

@@ -22,7 +22,7 @@ namespace ZALDETIA.RemoteDataAccess
         /// Books a quote. It checks the lock, uploads the quote chunks, then the line item chunk id
         /// list, then calls the booking service, all under one new operation key. It returns
         /// AccessDenied when no quote service can be obtained. If another party holds the lock, it
-        /// returns QuoteAlreadyLocked and puts a lock message in booking.
+        /// returns QuoteLocked and puts a lock message in booking.
         /// </summary>
         private ReturnCodes Booking(ZALDETIA.CommonLibrary.Quotation.clsQuotation oQuote, ref string booking, LineItemMasterHashCodeList alHashCodes, bool UpdateQuoteStatus)
         {
@@ -49,7 +49,7 @@ namespace ZALDETIA.RemoteDataAccess
                     LockReason iLockReason = (LockReason)iReason;
                     
                     //check locked.
-                    if (iLockReason == LockReason.NotLocked || iLockReason == LockReason.LockedByUser || iLockReason == LockReason.Active)
+                    if (iLockReason == LockReason.NotLocked || iLockReason == LockReason.LockedByCurrentUser || iLockReason == LockReason.Active)
                     {
                         //new key for booking operation
                         gKey = System.Guid.NewGuid();
@@ -120,7 +120,7 @@ namespace ZALDETIA.RemoteDataAccess
                     else
                     {
                         //do not save. return error.
-                        rc = ReturnCodes.QuoteAlreadyLocked;
+                        rc = ReturnCodes.QuoteLocked;
                         // The quote is not sent while someone else holds the lock. The caller
                         // receives the lock message in place of the server reply.
                         booking = CreateQuoteLockedErrorMessage(oQuote.QuotationID, iLockReason, oQuote.Status);
@@ -163,7 +163,7 @@ namespace ZALDETIA.RemoteDataAccess
                     LockReason iLockReason = (LockReason)iReason;
                 
                     //check locked.
-                    if (iLockReason == LockReason.NotLocked || iLockReason == LockReason.LockedByUser || iLockReason == LockReason.Active)
+                    if (iLockReason == LockReason.NotLocked || iLockReason == LockReason.LockedByCurrentUser || iLockReason == LockReason.Active)
                     {
                         //new key for certify operation
                         gKey = System.Guid.NewGuid();
@@ -224,7 +224,7 @@ namespace ZALDETIA.RemoteDataAccess
                     else
                     {
                         //do not save. return error.
-                        rc = ReturnCodes.QuoteAlreadyLocked;
+                        rc = ReturnCodes.QuoteLocked;
                         certify = CreateQuoteLockedErrorMessage(oQuote.QuotationID, iLockReason, oQuote.Status);
                     }	
                 }
@@ -265,7 +265,7 @@ namespace ZALDETIA.RemoteDataAccess
                     LockReason iLockReason = (LockReason)iReason;
                     
                     //check locked.
-                    if (iLockReason == LockReason.NotLocked || iLockReason == LockReason.LockedByUser || iLockReason == LockReason.Active)
+                    if (iLockReason == LockReason.NotLocked || iLockReason == LockReason.LockedByCurrentUser || iLockReason == LockReason.Active)
                     {
                         //new key for leadtime operation
                         gKey = System.Guid.NewGuid();
@@ -321,7 +321,7 @@ namespace ZALDETIA.RemoteDataAccess
                     else
                     {
                         //do not save. return error.
-                        rc = ReturnCodes.QuoteAlreadyLocked;
+                        rc = ReturnCodes.QuoteLocked;
                         leadtime = CreateQuoteLockedErrorMessage(oQuote.QuotationID, iLockReason, oQuote.Status);
                     }	
                 }
@@ -574,7 +574,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes SaveUserPricingPreferences(System.Guid userID, float marginAmt, float marginPct, double tax1, double tax2, float freightPct, float freightAmt, float laborAmt, float laborPct, bool freightTaxable, bool laborTaxable, float cpcMarginAmt, float cpcMarginPct, ZALDETIA.CommonLibrary.Quotation.MarkupTypes pricingType, string disclaimer)
         {
             ReturnCodes rc = WeltaRia.WebCommon.ReturnCodes.AccessDenied;
-            // On UserIsNotLoggedIn the user logs in again and the save is retried exactly once.
+            // On InvalidSessionID the user logs in again and the save is retried exactly once.
             // Any other failure is returned as it is.
             lock (this)
             {
@@ -583,7 +583,7 @@ namespace ZALDETIA.RemoteDataAccess
                 cpcMarginPct, pricingType, disclaimer);
                 UserPricingPreferencesOutputParams outputParams = null;
                 rc = SaveUserPricingPreferences(inputParams, out outputParams);
-                if (rc == ReturnCodes.UserIsNotLoggedIn)
+                if (rc == ReturnCodes.InvalidSessionID)
                 {
                     rc = LoginUser();
                     if (rc == ReturnCodes.Success)
@@ -607,7 +607,7 @@ namespace ZALDETIA.RemoteDataAccess
                 //check for compatibility.
                 if (serverSchemaVersion < 5)
                 {
-                    rc = ReturnCodes.ServerIncompatibleWithClientExt;
+                    rc = ReturnCodes.IncompatibleVersion;
                 }
                 else
                 {
@@ -637,7 +637,7 @@ namespace ZALDETIA.RemoteDataAccess
                 discountCodesContext);               
                 UserDiscountCodesOutputParams outputParams = null;
                 rc = SaveUserDiscountCodes(inputParams, out outputParams);
-                if (rc == ReturnCodes.UserIsNotLoggedIn)
+                if (rc == ReturnCodes.InvalidSessionID)
                 {
                     rc = LoginUser();
                     if (rc == ReturnCodes.Success)
@@ -660,7 +660,7 @@ namespace ZALDETIA.RemoteDataAccess
                 //check for compatibility.
                 if (serverSchemaVersion < 6)
                 {
-                    rc = ReturnCodes.ServerIncompatibleWithClientExt;
+                    rc = ReturnCodes.IncompatibleVersion;
                 }
                 else
                 {
@@ -689,7 +689,7 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 ReturnCodes rc = this.FillTwoStepCompany(ref alTwoStepList, alClients);
-                if (rc == ReturnCodes.UserIsNotLoggedIn)
+                if (rc == ReturnCodes.InvalidSessionID)
                 {
                     rc = this.LoginUser();
                     if (rc == ReturnCodes.Success)
@@ -710,7 +710,7 @@ namespace ZALDETIA.RemoteDataAccess
             lock(this)
             {
                 ReturnCodes rc = this.FillUser();
-                if (rc == ReturnCodes.UserIsNotLoggedIn)
+                if (rc == ReturnCodes.InvalidSessionID)
                 {
                     rc = LoginUser();
                     if (rc == ReturnCodes.Success)
@@ -738,7 +738,7 @@ namespace ZALDETIA.RemoteDataAccess
             lock(this)
             {
                 ReturnCodes rc = this.FillDiscounts(ref oA, UserID, Password, ClientID, vendor);
-                if (rc == ReturnCodes.UserIsNotLoggedIn)
+                if (rc == ReturnCodes.InvalidSessionID)
                 {
                     rc = LoginUser();
                     if (rc == ReturnCodes.Success)
@@ -762,7 +762,7 @@ namespace ZALDETIA.RemoteDataAccess
             lock (this)
             {
                 rc = this.FillClients(oA, UserID, Password, ClientID, vendor);
-                if (rc == ReturnCodes.UserIsNotLoggedIn)
+                if (rc == ReturnCodes.InvalidSessionID)
                 {
                     rc = LoginUser();
                     if (rc == ReturnCodes.Success)
@@ -881,7 +881,7 @@ namespace ZALDETIA.RemoteDataAccess
             lock(this)
             {
                 ReturnCodes rc = this.FillShippingMethods(ref alList);
-                if (rc == ReturnCodes.UserIsNotLoggedIn)
+                if (rc == ReturnCodes.InvalidSessionID)
                 {
                     rc = LoginUser();
                     if (rc == ReturnCodes.Success)
@@ -902,7 +902,7 @@ namespace ZALDETIA.RemoteDataAccess
         public ReturnCodes FillDiscountCodes(ref ZALDETIA.CommonLibrary.NameValue.DiscountCodeList alDiscountCodeList)
         {
             ReturnCodes rc = this.FillDiscountCodesP(ref alDiscountCodeList);
-            if (rc == ReturnCodes.UserIsNotLoggedIn)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
                 if (rc == ReturnCodes.Success)
@@ -938,13 +938,13 @@ namespace ZALDETIA.RemoteDataAccess
         #region Customer Items
 
         /// <summary>
-        /// No instance lock is taken here. It re-logs in once on UserIsNotLoggedIn and then
+        /// No instance lock is taken here. It re-logs in once on InvalidSessionID and then
         /// retries.
         /// </summary>
         public ReturnCodes FillCustomerPriceItems(ref ZALDETIA.CommonLibrary.CustomerPriceItemList alCustomerPriceItems)
         {
             ReturnCodes rc = this.FillCustomerPriceItemsP(ref alCustomerPriceItems);
-            if (rc == ReturnCodes.UserIsNotLoggedIn)
+            if (rc == ReturnCodes.InvalidSessionID)
             {
                 rc = LoginUser();
                 if (rc == ReturnCodes.Success)

@@ -346,7 +346,7 @@ namespace WeltaRia
                                 // saved only when the lock reason is New. Any other reason, or a
                                 // lock error, shows the lock failure message. The lock is released
                                 // only on the path that took it.
-                                if (AppObject.RemoteDataAccess.GetQuoteLock(m_oQuote.QuotationID, AppObject.User.UserID, ref sMsg) == ReturnCodes.SuccessNoErrors)
+                                if (AppObject.RemoteDataAccess.GetQuoteLock(m_oQuote.QuotationID, AppObject.User.UserID, ref sMsg) == ReturnCodes.Success)
                                 {
                                     if (sMsg == LockReason.New.ToString())
                                     {
@@ -363,7 +363,7 @@ namespace WeltaRia
                                                     // cached locally. A later failure overwrites the
                                                     // message, so the last failure to happen is the one
                                                     // reported.
-                                                    if (AppObject.RemoteDataAccess.SaveLineLevelInstallationCharges(li.LineItemID, li.InstallationCharges, true, lim.LineItemMasterID, lim.HashCode, m_oQuote.QuotationID) != ReturnCodes.SuccessNoErrors)
+                                                    if (AppObject.RemoteDataAccess.SaveLineLevelInstallationCharges(li.LineItemID, li.InstallationCharges, true, lim.LineItemMasterID, lim.HashCode, m_oQuote.QuotationID) != ReturnCodes.Success)
                                                         sMessage = "Changes could not be saved to the server.  Please try again later.";
                                                     else
                                                         if (!AppObject.LocalDataAccess.SaveLineToFileSystemForNonInvoicedCharge(m_oQuote, lim, bAllowCaching))

@@ -2695,7 +2695,7 @@ namespace WeltaRia
 				{
 					WebCommon.ReturnCodes retval = oAppObject.RemoteDataAccess.GetContact(contactID, out ccInfo);
 
-					if (retval != WebCommon.ReturnCodes.SUCCESS && showErrors == true)
+					if (retval != WebCommon.ReturnCodes.Success && showErrors == true)
 					{
 						System.Windows.Forms.MessageBox.Show(CenterpointQuoteControlsResources.Strings.AnErrorHasOccuredLoadingTheContactTheServerReturnCodeIs + retval.ToString());
 					}

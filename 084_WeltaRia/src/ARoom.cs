@@ -491,7 +491,7 @@ public abstract class ARoom : MarshalByRefObject, IDisposable
         string serialization = this.GetSerialization(true, pkVersion);
         hashSourceSize = serialization.Length;
         return WebCommon.Encryption.Hash.CalculateQuoteHashAsText(serialization,
-                                WebCommon.QuoteHashCodeType.Default,
+                                WebCommon.QuoteHashCodeType.UnitConfiguration,
                                 clsQuotation.GetQuoteHashTypeVersion(this.GetQuote()));
     }
     /// <summary>

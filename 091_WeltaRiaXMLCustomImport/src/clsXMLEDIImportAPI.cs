@@ -951,7 +951,7 @@ namespace WeltaRia.XMLCustomImport
             if (type == ZALDETIA.CommonLibrary.ConfiguratorTypes.ConfigurableOnly)
             {
                 string unitConfiguration = oLIM.UnitConfiguration;
-                oLIM.UnitConfigurationHashCode = Hash.CalculateQuoteHashAsText(unitConfiguration, QuoteHashCodeType.ForUnitConfiguration, qo.HashCodeTypeVersion);
+                oLIM.UnitConfigurationHashCode = Hash.CalculateQuoteHashAsText(unitConfiguration, QuoteHashCodeType.UnitConfiguration, qo.HashCodeTypeVersion);
                 oLIM.UnitConfigurationHashCheckDigit = unitConfiguration.Length;
             }
 

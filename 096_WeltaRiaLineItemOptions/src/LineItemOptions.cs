@@ -2112,7 +2112,7 @@ namespace WeltaRia.LineItemOptions
 											templateValNameUntranslated = string.Empty;
 											if (worked)
 											{
-												ppWebDBInfo = new BrandedParadigmPlusDatabaseInfo(BrandedParadigmPlusDatabaseInfoType.TemplateDisplayName, i, oldAttriID);
+												ppWebDBInfo = new BrandedParadigmPlusDatabaseInfo(BrandedParadigmPlusDatabaseInfoType.Template, i, oldAttriID);
 											}
 										}
 									}
@@ -2275,7 +2275,7 @@ namespace WeltaRia.LineItemOptions
 
 						BrandedParadigmPlusDatabaseInfo ppWebDBInfo = null;
 						//Create the ppwebdatabasinfo object if we don't already have the data needed to populate the backend names AND if the type of question requires a database hit
-						BrandedParadigmPlusDatabaseInfoType dbInfoType = BrandedParadigmPlusDatabaseInfoType.Undefined;
+						BrandedParadigmPlusDatabaseInfoType dbInfoType = BrandedParadigmPlusDatabaseInfoType.None;
 						// Backend names come from the brand database only for old XML; new XML
 						// carries them itself.
 						if (config.PopulateBackendName
@@ -2284,16 +2284,16 @@ namespace WeltaRia.LineItemOptions
 							switch (questionType)
 							{
 								case BackendQuestionType.GrilleApp:
-									dbInfoType = BrandedParadigmPlusDatabaseInfoType.GrilleApplication;
+									dbInfoType = BrandedParadigmPlusDatabaseInfoType.GrilleAppQnA;
 									break;
 								case BackendQuestionType.Window:
-									dbInfoType = BrandedParadigmPlusDatabaseInfoType.WindowQuestionsAndAnswers;
+									dbInfoType = BrandedParadigmPlusDatabaseInfoType.WindowQnA;
 									break;
 								case BackendQuestionType.Wrapping:
-									dbInfoType = BrandedParadigmPlusDatabaseInfoType.WindowGroupingQuestionsAnddAnswers;
+									dbInfoType = BrandedParadigmPlusDatabaseInfoType.WrappingQnA;
 									break;
 							}
-							if (dbInfoType != (BrandedParadigmPlusDatabaseInfoType.Undefined))
+							if (dbInfoType != (BrandedParadigmPlusDatabaseInfoType.None))
 							{
 								if (brandParadigmPlusVersionDatabaseInfo.Context == BrandParadigmPlusVersionDatabaseInfoContext.Disconnected)
 								{
@@ -2427,7 +2427,7 @@ namespace WeltaRia.LineItemOptions
 										currentAnswerGuid = new Guid(currentAnswerIdNode.Attributes[0].Value);
 									}
 
-									BrandedParadigmPlusDatabaseInfoType dbInfoType = windowSetDimensions ? BrandedParadigmPlusDatabaseInfoType.WindowSetDimension : BrandedParadigmPlusDatabaseInfoType.WindowDimension;
+									BrandedParadigmPlusDatabaseInfoType dbInfoType = windowSetDimensions ? BrandedParadigmPlusDatabaseInfoType.WindowSetDimensionBackendNames : BrandedParadigmPlusDatabaseInfoType.WindowDimensionBackendNames;
 									if (brandParadigmPlusVersionDatabaseInfo.Context == BrandParadigmPlusVersionDatabaseInfoContext.Disconnected)
 									{
 										brandParadigmPlusVersionDatabaseInfo.LoadQnA(dbInfoType, brandPPWebDimensionQuestionGuid, currentAnswerGuid, ref questionGroupBackendName, ref backendName, ref answerBackendName);
@@ -2457,7 +2457,7 @@ namespace WeltaRia.LineItemOptions
 								}
 								else if (hasNewUnitXML == false)
 								{
-									BrandedParadigmPlusDatabaseInfoType brandPpOptionType = windowSetDimensions ? BrandedParadigmPlusDatabaseInfoType.WindowSetDimensionOptions : BrandedParadigmPlusDatabaseInfoType.WindowDimensionOptions;
+									BrandedParadigmPlusDatabaseInfoType brandPpOptionType = windowSetDimensions ? BrandedParadigmPlusDatabaseInfoType.WindowSetDimensionDisplayName : BrandedParadigmPlusDatabaseInfoType.WindowDimensionDisplayName;
 									Guid optionId = new Guid(currentAnswerIdNode.Attributes[0].Value);
 
 									if (brandParadigmPlusVersionDatabaseInfo.Context == BrandParadigmPlusVersionDatabaseInfoContext.Disconnected)
@@ -2672,7 +2672,7 @@ namespace WeltaRia.LineItemOptions
 								else
 								{
 									mullData.Name = string.Empty;
-									mullData.NeededBrandedPPDBInfo = new BrandedParadigmPlusDatabaseInfo(BrandedParadigmPlusDatabaseInfoType.MullValue, mullValueID);
+									mullData.NeededBrandedPPDBInfo = new BrandedParadigmPlusDatabaseInfo(BrandedParadigmPlusDatabaseInfoType.MullValues, mullValueID);
 								}
 							}
 						}
@@ -2747,7 +2747,7 @@ namespace WeltaRia.LineItemOptions
 												}
 												else
 												{
-													ppWebDBInfo = new BrandedParadigmPlusDatabaseInfo(BrandedParadigmPlusDatabaseInfoType.MullAnswer, mullValue);
+													ppWebDBInfo = new BrandedParadigmPlusDatabaseInfo(BrandedParadigmPlusDatabaseInfoType.MullAnswers, mullValue);
 												}
 											}
 										}

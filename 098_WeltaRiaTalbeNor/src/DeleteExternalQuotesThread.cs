@@ -341,7 +341,7 @@ namespace WeltaRia.TalbeNor
 										{
 											// Verify with server that quotes are not in process queue
 											List<Guid> alInProcess = new List<Guid>();
-											if (this.m_oAppObject.RemoteDataAccess.CheckProcessQueue(quotesToDelete, out alInProcess) == ReturnCodes.SUCCESS)
+											if (this.m_oAppObject.RemoteDataAccess.CheckProcessQueue(quotesToDelete, out alInProcess) == ReturnCodes.Success)
 											{
 												//Unlock the quotes in process
 												this.m_oAppObject.LocalDataAccess.UnlockQuotes(alInProcess, this.m_gLockID);

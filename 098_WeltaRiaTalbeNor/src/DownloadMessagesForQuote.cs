@@ -59,7 +59,7 @@ namespace WeltaRia.TalbeNor
 					string xmlmessages = "";		
 
 					ReturnCodes lrc = this.m_oRDA.GetAllMessages(m_oAppObject.User.MachineID, m_oAppObject.User.UserID, ref xmlmessages);
-					if (lrc == ReturnCodes.SUCCESS)
+					if (lrc == ReturnCodes.Success)
 					{
 						List<Message> alMessages = HelperFunctions.ConvertMessageXMLToObjects(xmlmessages);
 						if (alMessages.Count > 0)

@@ -155,7 +155,7 @@ namespace WeltaRia.TalbeNor
                     {
                         string Messages = "";
                         WeltaRia.WebCommon.ReturnCodes rc = oRDA.GetAllMessages(MachineID, UserID, ref Messages);
-                        if (rc == WeltaRia.WebCommon.ReturnCodes.NEW_MESSAGES)
+                        if (rc == WeltaRia.WebCommon.ReturnCodes.Success)
                         {
                             System.Collections.Generic.List<ZALDETIA.CommonLibrary.Message> oMessages = HelperFunctions.ConvertMessageXMLToObjects(Messages);
                             if (oMessages.Count > 0)

@@ -784,7 +784,7 @@ namespace ZALDETIA.LocalDataAccess
             {
                 string sQuery;
                 DbDataReader dReader;
-                LockReason lrReturn = LockReason.QuoteNotFound;
+                LockReason lrReturn = LockReason.NotFound;
 
                 DbConnection oConnection = GetDBConnection();
 
@@ -804,15 +804,15 @@ namespace ZALDETIA.LocalDataAccess
 
                         // A Guid.Empty lock or a processing ID means processing; the current user,
                         // the order process and any other user follow in that order. If no row is
-                        // found, QuoteNotFound is kept.
+                        // found, NotFound is kept.
                         if (Locked == Guid.Empty || m_alProcessingID.Contains(Locked))
                             lrReturn = LockReason.LockedForProcessing;
                         else if (Locked == this.gUserID)
-                            lrReturn = LockReason.LockedByUser;
+                            lrReturn = LockReason.LockedByCurrentUser;
                         else if (Locked == GeneralConstants.OrderProcessUserID)
-                            lrReturn = LockReason.LockByOrderProcess;
+                            lrReturn = LockReason.LockedForOrderProcessing;
                         else
-                            lrReturn = LockReason.LockedByOtherUser;
+                            lrReturn = LockReason.LockedByAnotherUser;
                     }
                     else
                         lrReturn = LockReason.NotLocked;

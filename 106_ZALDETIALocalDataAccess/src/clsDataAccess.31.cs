@@ -234,9 +234,9 @@ namespace ZALDETIA.LocalDataAccess
                         oDR["MarkupType"] = DBNull.Value;
                     }
 
-                    // NA is written as NULL in the same way, and other price types are stored as
+                    // NotSet is written as NULL in the same way, and other price types are stored as
                     // their integer value.
-                    if (TSData.MarkupPriceType != WeltaRia.WebCommon.TwoStepCompanyMarkupPriceTypes.NA)
+                    if (TSData.MarkupPriceType != WeltaRia.WebCommon.TwoStepCompanyMarkupPriceTypes.NotSet)
                     {
                         oDR["MarkupPriceType"] = Convert.ToInt32(TSData.MarkupPriceType);
                     }

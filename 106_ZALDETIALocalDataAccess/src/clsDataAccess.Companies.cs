@@ -427,7 +427,7 @@ namespace ZALDETIA.LocalDataAccess
         DbCommand cmd = null;
 
         //set the default we want to return
-        TwoStepCompanyMarkupPriceTypes returnType = TwoStepCompanyMarkupPriceTypes.SellPrice;
+        TwoStepCompanyMarkupPriceTypes returnType = TwoStepCompanyMarkupPriceTypes.DealerPrice;
 
 
         using (DbConnection connection = this.GetDBConnection())

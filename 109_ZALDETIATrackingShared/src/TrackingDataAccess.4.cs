@@ -460,7 +460,7 @@ namespace ZALDETIA.TrackingShared
             int ResolutionWidth, int ResolutionHeight)
         {
             return GetWorkOrderImage(UnitDrawingComp, ResolutionWidth, 
-                ResolutionHeight, System.Guid.Empty, ViewImagePullFrom.LineItemMasterOnly, false, true);
+                ResolutionHeight, System.Guid.Empty, ViewImagePullFrom.LineItemMaster, false, true);
         }
 
         /// <summary>
@@ -535,7 +535,7 @@ namespace ZALDETIA.TrackingShared
                             //And add the layer tag to the array
                             oLayerTags.Add(new LayerTag(oLayerCont.sLayerName, true));
                         }
-                        else if (((PullFrom == ViewImagePullFrom.LineItemMasterOnly) ||
+                        else if (((PullFrom == ViewImagePullFrom.LineItemMaster) ||
                                  (PullFrom == ViewImagePullFrom.Both)))
                         {
                             oLayerCont.Invisible = false;

@@ -7,8 +7,8 @@ namespace ZALDETIA.RemoteDataAccessSQL
     internal static class Extensions
     {
         /// <summary>
-        /// Only Disc and Sql have a mapping; any other value throws, so a new storage type needs a
-        /// case here.
+        /// Only Disc and NotSpecified (the SQL database) have a mapping; any other value throws, so a
+        /// new storage type needs a case here.
         /// </summary>
         public static BlobConfiguration.ProviderTypes Convert(this BlobStorageType type)
         {
@@ -16,7 +16,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             {
                 case BlobStorageType.Disc:
                     return BlobConfiguration.ProviderTypes.Disk;
-                case BlobStorageType.Sql:
+                case BlobStorageType.NotSpecified:
                     return BlobConfiguration.ProviderTypes.Sql;
                 default:
                     throw new NotImplementedException(string.Format("{0}", type));

@@ -66,7 +66,7 @@ namespace ZALDETIA.RemoteDataAccessSQL {
                 pkVersiontemp = 0;
 
 
-                ParadigmPlus.WebCommon.ReturnCodes returnCode = ParadigmPlus.WebCommon.ReturnCodes.prc_SUCCESS;
+                ParadigmPlus.WebCommon.ReturnCodes returnCode = ParadigmPlus.WebCommon.ReturnCodes.Success;
 
                 // The procedure is called only when a configurator version, PK version or PK
                 // filename was requested. Working path and brand list requests skip it.
@@ -167,7 +167,7 @@ namespace ZALDETIA.RemoteDataAccessSQL {
                                 if (fireNoContentException) {
                                     returnCode = ParadigmPlus.WebCommon.ReturnCodes.prc_NOCONTENT;
                                 } else {
-                                    returnCode = ParadigmPlus.WebCommon.ReturnCodes.prc_SUCCESS;
+                                    returnCode = ParadigmPlus.WebCommon.ReturnCodes.Success;
                                 }
 
                             } //End if oReader.Read
@@ -202,7 +202,7 @@ namespace ZALDETIA.RemoteDataAccessSQL {
 
                                 if (!oReader.IsDBNull(0)) {
                                     workingPathtemp = oReader.GetString(0);
-                                    returnCode = ParadigmPlus.WebCommon.ReturnCodes.prc_SUCCESS;
+                                    returnCode = ParadigmPlus.WebCommon.ReturnCodes.Success;
                                 } else {
                                     returnCode = ParadigmPlus.WebCommon.ReturnCodes.prc_NOCONTENT;
                                 }
@@ -246,7 +246,7 @@ namespace ZALDETIA.RemoteDataAccessSQL {
                 } //End if 3
 
 
-                // When no flag is set, this is still prc_SUCCESS and all outputs keep their reset
+                // When no flag is set, this is still Success and all outputs keep their reset
                 // values.
                 return returnCode;
             });

@@ -349,14 +349,14 @@ namespace ZALDETIA.RemoteDataAccessSQL
 
 		private TwoStepCompanyMarkupPriceTypes GetTwoStepCompanyMarkupPriceType(Guid companyID, SqlConnection conn)
 		{
-			TwoStepCompanyMarkupPriceTypes type = TwoStepCompanyMarkupPriceTypes.NOT_DEFINED;
+			TwoStepCompanyMarkupPriceTypes type = TwoStepCompanyMarkupPriceTypes.NotSet;
 			using (var cmd = new SqlCommand("GetTwoStepCompanyMarkupPriceType", conn))
 			{
 				cmd.CommandType = CommandType.StoredProcedure;
 				cmd.CommandTimeout = CommandTimeOut;
 				cmd.Parameters.AddWithValue("@CompanyID", companyID);
 
-				// A NULL or missing result leaves NOT_DEFINED.
+				// A NULL or missing result leaves NotSet.
 				object retVal = cmd.ExecuteScalar();
 				if (retVal != null && retVal != DBNull.Value)
 				{
@@ -371,7 +371,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		{
 			return m_oRetry.ExecuteWithRetry(conn =>
 			{
-				TwoStepCompanyMarkupTypes type = TwoStepCompanyMarkupTypes.NOT_DEFINED;
+				TwoStepCompanyMarkupTypes type = TwoStepCompanyMarkupTypes.None;
 				using (var cmd = new SqlCommand("GetTwoStepCompanyMarkupType", conn))
 				{
 					cmd.CommandType = CommandType.StoredProcedure;

@@ -455,11 +455,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
                                 }
                                 else if (lockID == userID || lockID == UserID)
                                 {
-                                    returnValue = LockReason.LockedByUser;
+                                    returnValue = LockReason.LockedByCurrentUser;
                                 }
                                 else
                                 {
-                                    returnValue = LockReason.LockedByOther;
+                                    returnValue = LockReason.LockedByAnotherUser;
                                 }
                             }
                             else
@@ -483,11 +483,11 @@ namespace ZALDETIA.RemoteDataAccessSQL
                         }
                         else if (lockIDPrev == userID)
                         {
-                            prevLockTemp = LockReason.LockedByUser;
+                            prevLockTemp = LockReason.LockedByCurrentUser;
                         }
                         else
                         {
-                            prevLockTemp = LockReason.LockedByOther;
+                            prevLockTemp = LockReason.LockedByAnotherUser;
                         }
                     }
                     else
@@ -556,15 +556,15 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             }
                             else if ((Guid)drq[1] == userID)
                             {
-                                returnValue = LockReason.LockedByUser;
+                                returnValue = LockReason.LockedByCurrentUser;
                             }
                             else if ((Guid)drq[1] == ZALDETIA.CommonLibrary.Constants.GeneralConstants.OrderProcessUserID)
                             {
-                                returnValue = LockReason.LockedByOrderProcessing;
+                                returnValue = LockReason.LockedForOrderProcessing;
                             }
                             else
                             {
-                                returnValue = LockReason.LockedByOther;
+                                returnValue = LockReason.LockedByAnotherUser;
                             }
                         }
                         else

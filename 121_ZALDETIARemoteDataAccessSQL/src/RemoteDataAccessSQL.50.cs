@@ -717,7 +717,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             {
                 projectLockStatus = this.GetProjectLock(project.ProjectID, this.UserID, false, out lockCode);
                 // Lock the Project if the Project is unlocked or if the User has a lock on the Quote (and project is unlocked)
-                saveProject = projectLockStatus == LockReason.ItemUnlocked || (projectLockStatus == LockReason.ItemLockedByGivenUser && lockCode == LockReason.NoReasonGiven);
+                saveProject = projectLockStatus == LockReason.NotLocked || (projectLockStatus == LockReason.LockedByCurrentUser && lockCode == LockReason.NoReasonGiven);
             }
 
             if (addProject || saveProject)
@@ -741,7 +741,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             }
 
             // Clean up any locks that may be set
-            if (projectLockStatus == LockReason.ItemUnlocked || projectLockStatus == LockReason.ItemLockedByGivenUser)
+            if (projectLockStatus == LockReason.NotLocked || projectLockStatus == LockReason.LockedByCurrentUser)
             {
                 if (lockCode == LockReason.NoReasonGiven)
                 {

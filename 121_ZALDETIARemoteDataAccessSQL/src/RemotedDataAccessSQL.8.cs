@@ -1022,13 +1022,13 @@ namespace ZALDETIA.RemoteDataAccessSQL
 		}
 
 		/// <summary>
-		/// stealLock and userID are sent again unchanged on the retry. prevLock starts as Unlocked
+		/// stealLock and userID are sent again unchanged on the retry. prevLock starts as NotLocked
 		/// and ends up holding the value from the last call made.
 		/// </summary>
 		public override LockReason GetProjectLock(int projectID, Guid userID, bool stealLock, out LockReason prevLock)
 		{
 			SetContext();
-			prevLock = LockReason.Unlocked;
+			prevLock = LockReason.NotLocked;
 			// The lock result comes from the attempt that succeeded. A lock taken during an
 			// attempt whose token was rejected is not released here.
 			LockReason oReturnValue = GetProjectLockP(projectID, userID, stealLock, out prevLock);

@@ -34,7 +34,7 @@ namespace WeltaRia
         {
             switch (oBaseField.ControlType)
             {
-                case BaseQuoteHeaderConfiguration.BaseQuoteHeaderFieldControlTypes.TextBox:
+                case BaseQuoteHeaderConfiguration.BaseQuoteHeaderFieldControlTypes.Text:
                     {
                         TextBox txt = new TextBox();
                         txt.Name = oBaseField.Name;
@@ -171,7 +171,7 @@ namespace WeltaRia
                         panelMain.Controls.Add(txt);
                     }
                     break;
-                case BaseQuoteHeaderConfiguration.BaseQuoteHeaderFieldControlTypes.CheckBox:
+                case BaseQuoteHeaderConfiguration.BaseQuoteHeaderFieldControlTypes.Checkbox:
                     {
                         CheckBox check = new CheckBox();
                         check.Name = oBaseField.Name;

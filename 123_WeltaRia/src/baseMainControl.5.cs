@@ -139,9 +139,9 @@ namespace WeltaRia
 					switch(unused.ControlType)
 					{
 						// A checkbox always has a value, so it can never fail the required check.
-						case ZALDETIA.ApplicationConfiguration.BaseQuoteHeaderConfiguration.BaseQuoteHeaderFieldControlTypes.Checked:
+						case ZALDETIA.ApplicationConfiguration.BaseQuoteHeaderConfiguration.BaseQuoteHeaderFieldControlTypes.Checkbox:
 							break;
-						case ZALDETIA.ApplicationConfiguration.BaseQuoteHeaderConfiguration.BaseQuoteHeaderFieldControlTypes.Combo:
+						case ZALDETIA.ApplicationConfiguration.BaseQuoteHeaderConfiguration.BaseQuoteHeaderFieldControlTypes.ComboBox:
 
 							// A disabled combo is not reported even when it is empty.
 							if(((ComboBox) m_dctConfigurableFieldControls[key]).SelectedItem == null && ((ComboBox) m_dctConfigurableFieldControls[key]).Enabled)
@@ -152,7 +152,7 @@ namespace WeltaRia
 
 							break;
 
-						case ZALDETIA.ApplicationConfiguration.BaseQuoteHeaderConfiguration.BaseQuoteHeaderFieldControlTypes.Date:
+						case ZALDETIA.ApplicationConfiguration.BaseQuoteHeaderConfiguration.BaseQuoteHeaderFieldControlTypes.DatePicker:
 
 							// DateTime.MinValue is the "no date" value, the same one
 							// SetDefaultAnswers writes before it applies any configured default.

@@ -873,7 +873,7 @@ namespace WeltaRia
 													{
 														break;
 													}
-												case BaseQuoteHeaderConfiguration.BaseQuoteHeaderFieldControlTypes.CheckBox:
+												case BaseQuoteHeaderConfiguration.BaseQuoteHeaderFieldControlTypes.Checkbox:
 													{
 														bool cbVal;
 														if (bool.TryParse(val, out cbVal))
@@ -909,7 +909,7 @@ namespace WeltaRia
 												// A text box keeps the value in Tag as well as in
 												// Text. The break leaves the switch, so only text
 												// boxes reach the Text assignment below.
-												case BaseQuoteHeaderConfiguration.BaseQuoteHeaderFieldControlTypes.TextBox:
+												case BaseQuoteHeaderConfiguration.BaseQuoteHeaderFieldControlTypes.Text:
 													{
 														((TextBox)this.m_dctConfigurableFieldControls[key]).Tag = val;
 														break;

@@ -320,13 +320,10 @@ namespace ZALDETIA.AutoloaderLib
 		Unspecified = 0,
 		CenterPoint = 1,
 		TouchQuoteForWindows = 2,
-		// Names the main program uses for the values above.
-		NotSpecified = Unspecified,
-		TouchQuote = TouchQuoteForWindows,
 		// Named by 009 (WeltaRia.ClientApplication).
 		Paradigm = 8,
 		// Named by 009 (Form1).
-		Touch = TouchQuote, QuotingClient = 9
+		QuotingClient = 9
 	}
 
 	public enum IPCStatus

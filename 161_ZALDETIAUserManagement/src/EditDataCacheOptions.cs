@@ -263,7 +263,7 @@ namespace ZALDETIA.UserManagement
                         UpdateUserCacheOptions( m_oCurrentUser.UserID, Guid.Empty,
                         m_oCacheOptions );
 
-                    if( iRetVal != ReturnCodes.DATA_SAVED )
+                    if( iRetVal != ReturnCodes.Success )
                     {
                         m_sErrorMessage += Environment.NewLine;
                         m_sErrorMessage += "The cache options for user " +
@@ -296,7 +296,7 @@ namespace ZALDETIA.UserManagement
                         ReturnCodes iRetVal = m_wsConnect.
                             UpdateUserCacheOptions( UserID, Guid.Empty, m_oCacheOptions );
 
-                        if( iRetVal != ReturnCodes.DATA_SAVED )
+                        if( iRetVal != ReturnCodes.Success )
                         {
                             m_sErrorMessage += Environment.NewLine;
                             m_sErrorMessage += "The cache options for user " + sUser + " could not be updated.";

@@ -768,7 +768,7 @@ namespace ZALDETIA.CenterpointUI
                 // attempt, including retries.
                 oPayment.ClientID = m_oQuote.ClientID;
                 ReturnCodes returnCode = QuickBooksMerchantServicesIntegration.QuickBooksMerchantServicesIntegration.ProcessCreditCardPayment(oPayment, true, ref sErrorMessage, m_oAppObject);
-                if (returnCode == ReturnCodes.TransactionSucceeded)
+                if (returnCode == ReturnCodes.Success)
                 {
                     bSuccess = true;
                 }
@@ -839,7 +839,7 @@ namespace ZALDETIA.CenterpointUI
                 {
                     payment.ClientID = m_oQuote.ClientID;
                     ReturnCodes returnCode = QuickBooksMerchantServicesIntegration.QuickBooksMerchantServicesIntegration.ProcessCreditCardRefund(payment, true, ref errorMessage, m_oAppObject);
-                    if (returnCode == ReturnCodes.TransactionSucceeded)
+                    if (returnCode == ReturnCodes.Success)
                     {
                         bSuccess = true;
                     }
@@ -904,7 +904,7 @@ namespace ZALDETIA.CenterpointUI
             {
                 oPayment.ClientID = m_oQuote.ClientID;
                 ReturnCodes returnCode = QuickBooksMerchantServicesIntegration.QuickBooksMerchantServicesIntegration.ProcessCreditCardVoid(oPayment, true, ref sErrorMessage, m_oAppObject);
-                if (returnCode == ReturnCodes.TransactionSucceeded)
+                if (returnCode == ReturnCodes.Success)
                 {
                     bSuccess = true;
                 }

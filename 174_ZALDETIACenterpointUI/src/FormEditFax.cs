@@ -1208,7 +1208,7 @@ namespace ZALDETIA.CenterpointUI
                                     this.m_sReportName,
                                     this.GetReportOptions(),
                                     oAppObject.User.UserID,
-                                    ref strRet) != WeltaRia.WebCommon.ReturnCodes.rcGood)
+                                    ref strRet) != WeltaRia.WebCommon.ReturnCodes.Success)
                     {
                         // This exception is not caught in this form. It ends the submit handler,
                         // and the dialog stays open.
@@ -1223,9 +1223,9 @@ namespace ZALDETIA.CenterpointUI
                         return;
                     }
 
-                    // Non-manufacturer saves are checked against rcGood. Any other return code
+                    // Non-manufacturer saves are checked against Success. Any other return code
                     // throws.
-                    if (oAppObject.RemoteDataAccess.SaveFaxQueueData(data) != WeltaRia.WebCommon.ReturnCodes.rcGood)
+                    if (oAppObject.RemoteDataAccess.SaveFaxQueueData(data) != WeltaRia.WebCommon.ReturnCodes.Success)
                         throw new System.Exception("Failed to save fax.");
                 }
             }

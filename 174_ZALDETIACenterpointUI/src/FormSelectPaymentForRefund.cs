@@ -72,7 +72,7 @@ namespace ZALDETIA.CenterpointUI
             }
             else
             {
-                if (appObject.RemoteDataAccess.GetQuotePaymentsToRefundForClient(quote.ClientID, out m_alQuotePayments) != ReturnCodes.SUCCESS)
+                if (appObject.RemoteDataAccess.GetQuotePaymentsToRefundForClient(quote.ClientID, out m_alQuotePayments) != ReturnCodes.Success)
                 {
                     // On failure only the message is shown. The count check below then decides how
                     // the dialog looks.

@@ -98,7 +98,7 @@ namespace ZALDETIA.CenterpointUI
         {
           result = appObject.RemoteDataAccessSQL.GetProjectLock(project.ProjectID, appObject.User.UserID, false, out reason);
           //If result is locked by other user, then see if we are allowed to steal it.
-          if ((result == LockReason.LockedByOtherUser) && allowUpdate)
+          if ((result == LockReason.LockedByAnotherUser) && allowUpdate)
           {
             // Asks the user before requesting the lock again with the force flag set. Only
             // internal users get this option.
@@ -113,7 +113,7 @@ namespace ZALDETIA.CenterpointUI
 
         //If project lock really came back as locked, that means the project is already locked and we should choose
         // to edit it or read only.
-        if ((result != LockReason.Unlocked) && (!newProject))
+        if ((result != LockReason.NotLocked) && (!newProject))
         {
           readOnly = true;
           //The project is considered readonly and will not be saved, but we don't want to popup the message
@@ -219,7 +219,7 @@ namespace ZALDETIA.CenterpointUI
           appObject.User.UserID, false, ref getLockResult, ref reason);
 
       //If it isn't locked, we can't save.
-      if (getLockResult != LockReason.Unlocked)
+      if (getLockResult != LockReason.NotLocked)
       {
         outOfDateMsg = CenterpointUIResources.Strings.ProjectNotSaved + CenterpointUIResources.Strings.ProjectLockedByOtherUser;
       }
@@ -268,7 +268,7 @@ namespace ZALDETIA.CenterpointUI
 
         // The project is unlocked again only when the lock was free before this save. A lock the
         // caller already held (reason is not NotLocked) stays in place.
-        if (reason == LockReason.NotLocked && getLockResult == LockReason.Unlocked)
+        if (reason == LockReason.NotLocked && getLockResult == LockReason.NotLocked)
         {
           if (appObject.User.Manufacturer)
             appObject.RemoteDataAccessSQL.UnlockProject(project.ProjectID);
@@ -368,7 +368,7 @@ namespace ZALDETIA.CenterpointUI
           if (appObject.RemoteDataAccess.GetProjectLock(project.ProjectID,
             appObject.User.UserID, false, ref getLockResult, ref reason) == ReturnCodes.Success)
           {
-            if (getLockResult == LockReason.Unlocked)
+            if (getLockResult == LockReason.NotLocked)
             {
               bool success = false;
               if (appObject.RemoteDataAccess.UpdateProjectName(project.ProjectID,
@@ -413,7 +413,7 @@ namespace ZALDETIA.CenterpointUI
         if (string.IsNullOrEmpty(failMsg) && project.ProjectID != -1 && !added)
         {
           getLockResult = appObject.RemoteDataAccessSQL.GetProjectLock(project.ProjectID, appObject.User.UserID, false, out reason);
-          if (getLockResult == LockReason.Unlocked)
+          if (getLockResult == LockReason.NotLocked)
           {
             if (!appObject.RemoteDataAccessSQL.UpdateProjectName(project.ProjectID, newName))
               failMsg = CenterpointUIResources.Strings.ThereWasAnErrorWhileAttemptingToRenameTheProject + " " +
@@ -467,7 +467,7 @@ namespace ZALDETIA.CenterpointUI
                                           false,
                                           false);
 
-      quoteSearch.SearchContext = QuoteSearchContext.Project;
+      quoteSearch.SearchContext = QuoteSearchContext.Projects;
       DialogResult result = quoteSearch.ShowDialog();
 
       projectName = quoteSearch.ProjectName;

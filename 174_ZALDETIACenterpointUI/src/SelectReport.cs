@@ -1168,7 +1168,7 @@ namespace ZALDETIA.CenterpointUI
                         // the prompt is skipped.
                         ReturnCodes returnCode = m_oAppObject.RemoteDataAccess.GetQuoteLastUpdated(m_oCurrentQuote.QuotationID, ref lastUpdate);
                         //If our data's out of date, prompt the user.
-                        if (returnCode == ReturnCodes.ok && m_oCurrentQuote.LastServerUpdate != lastUpdate)
+                        if (returnCode == ReturnCodes.Success && m_oCurrentQuote.LastServerUpdate != lastUpdate)
                         {
                             string defaultMessage = string.Format(CenterpointUIResources.Strings.TheVersionsOfTheQuoteOnTheServerAndClientAreNotSynchronizedItIsPossibleThatTheQuoteIsOutOfDateUpdateThgeQuoteToGetTheLatestDataFromTheServerDoYouStillWantToFaxTheQuote, this.m_oAppObject.AppConfig.SystemNameRetailQuoteSingular);
                             string defaultTitle = string.Format(CenterpointUIResources.Strings.QuoteNotSynchronized, this.m_oAppObject.AppConfig.SystemNameRetailQuoteSingularCaps);

@@ -280,7 +280,7 @@ namespace ResourceScheduling
 			AppointmentTypeValues.Add(new KeyValuePair<int, string>((int)ResourceSchedulingClassLibrary.AppointmentType.Service, "Service"));
 			if (m_oConfig.RetentionEnabled)
 			{
-				AppointmentTypeValues.Add(new KeyValuePair<int, string>((int)ResourceSchedulingClassLibrary.AppointmentType.Retention, "Held Items"));
+				AppointmentTypeValues.Add(new KeyValuePair<int, string>((int)ResourceSchedulingClassLibrary.AppointmentType.HeldItems, "Held Items"));
 			}
 			if (m_oConfig.ReturnsAvailable)
 			{
@@ -928,13 +928,13 @@ namespace ResourceScheduling
 			{
 				switch (searchColumn)
 				{
-					case ResourceSchedulingSearchColumn.AppointmentDate:
+					case ResourceSchedulingSearchColumn.AppointmentDates:
 						name = "AppointmentDate";
 						break;
-					case ResourceSchedulingSearchColumn.ServiceType:
+					case ResourceSchedulingSearchColumn.AppointmentType:
 						name = "ServiceType";
 						break;
-					case ResourceSchedulingSearchColumn.ClientID:
+					case ResourceSchedulingSearchColumn.ClientIntegrationID:
 						name = "ClientIntegrationID";
 						break;
 					case ResourceSchedulingSearchColumn.ClientName:
@@ -943,19 +943,19 @@ namespace ResourceScheduling
 					case ResourceSchedulingSearchColumn.CompletedTime:
 						name = "CompletedTime";
 						break;
-					case ResourceSchedulingSearchColumn.ShippingCustomField3:
+					case ResourceSchedulingSearchColumn.ContactCustom3:
 						name = "ShippingCustom3";
 						break;
-					case ResourceSchedulingSearchColumn.ShippingFax:
+					case ResourceSchedulingSearchColumn.ContactFax:
 						name = "ShippingFax";
 						break;
-					case ResourceSchedulingSearchColumn.ShippingPhone:
+					case ResourceSchedulingSearchColumn.ContactPhone:
 						name = "ShippingPhone";
 						break;
 					case ResourceSchedulingSearchColumn.HasPurchasedParts:
 						name = "HasPurchasedParts";
 						break;
-					case ResourceSchedulingSearchColumn.UnscheduledHeldItems:
+					case ResourceSchedulingSearchColumn.HeldItems:
 						name = "UnscheduledHeldItems";
 						break;
 					case ResourceSchedulingSearchColumn.MaxCrew:
@@ -973,13 +973,13 @@ namespace ResourceScheduling
 					case ResourceSchedulingSearchColumn.ManufacturingStatus:
 						name = "ManufacturingStatus";
 						break;
-					case ResourceSchedulingSearchColumn.Weight:
+					case ResourceSchedulingSearchColumn.ProductWeight:
 						name = "Weight";
 						break;
 					case ResourceSchedulingSearchColumn.Rush:
 						name = "RushTiny";
 						break;
-					case ResourceSchedulingSearchColumn.ScheduedTime:
+					case ResourceSchedulingSearchColumn.ScheduledTime:
 						name = "ScheduledTime";
 						break;
 					case ResourceSchedulingSearchColumn.ShipDate:
@@ -988,7 +988,7 @@ namespace ResourceScheduling
 					case ResourceSchedulingSearchColumn.ShippingAddress1:
 						name = "ShippingAddress1";
 						break;
-					case ResourceSchedulingSearchColumn.ShippingLocation:
+					case ResourceSchedulingSearchColumn.ShippingBranch:
 						name = "ShippingBranch";
 						break;
 					case ResourceSchedulingSearchColumn.ShippingCity:

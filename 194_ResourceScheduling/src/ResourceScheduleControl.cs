@@ -553,7 +553,7 @@ namespace ResourceScheduling
                     if (oEditForm.ShowDialog() == DialogResult.OK)
                     {
                         AppointmentObject oNewAppt = oEditForm.Appointment;
-                        oNewAppt.Type = AppointmentType.Normal;
+                        oNewAppt.Type = AppointmentType.AdHoc;
                         mfTimeTable.BeginInit();
                         mfTimeTable.Schedule.Items.Add(oNewAppt);
                         mfTimeTable.EndInit();

@@ -748,7 +748,7 @@ namespace ResourceScheduling
                             tnReturnLines.Nodes.Add(child);
                         }
                     }
-                    else if (item.ServiceType == AppointmentType.HeldItem)
+                    else if (item.ServiceType == AppointmentType.HeldItems)
                     {
                         if (!tnHeldItemLines.Nodes.ContainsKey(child.Text))
                         {

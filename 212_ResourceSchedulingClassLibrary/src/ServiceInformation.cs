@@ -22,9 +22,6 @@ namespace ResourceSchedulingClassLibrary
     HeldItems,
     SiteMeasurement,
     Project,
-    Normal = AdHoc,
-    HeldItem = HeldItems,
-    Retention = HeldItems,
   }
 
   /// <summary>

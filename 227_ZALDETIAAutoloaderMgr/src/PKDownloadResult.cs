@@ -36,7 +36,7 @@ namespace ZALDETIA.AutoloaderMgr
         /// </summary>
         PKAlreadyExist,
         // Named by 009 (Form1).
-        Failure = Fail, Error = 7, Fatal, MissingRequiredBrandFiles, VersionNotFound,
+        Error = 7, Fatal, MissingRequiredBrandFiles, VersionNotFound,
         // Named by 019 (PK management's download window).
         DownloadingError, NoFreeDiskSpace, NoWriteAccess
     }                                

@@ -20,8 +20,7 @@ namespace ZALDETIA.ApplicationConfiguration
             Currency = 3,
             Checkbox = 4,
             Button = 5,
-            // Named by 123 (BaseQuoteHeader): the same controls under its names, then two more.
-            TextBox = Text, Combo = ComboBox, Date = DatePicker, CheckBox = Checkbox, Checked = Checkbox,
+            // Named by 123 (BaseQuoteHeader).
             DollarYear = 6, Label = 7
         }
 

@@ -8,8 +8,6 @@ namespace ZALDETIA.ApplicationConfiguration
 		NotSpecified = 0,
 
 		Azure,
-		Disc,
-		// no blob store: the unit configurations stay in the SQL database
-		Sql = NotSpecified
+		Disc
 	}
 }

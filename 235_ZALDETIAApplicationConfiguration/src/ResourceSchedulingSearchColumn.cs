@@ -39,17 +39,6 @@ namespace ZALDETIA.ApplicationConfiguration
         CompletedTouchTime = 32,
         ManufacturingStatus = 33,
         ProductWeight = 34,
-        DateRequested = 35,
-        // The names 194's search control gives the columns above (the config holds their numbers).
-        AppointmentDate = AppointmentDates,
-        ServiceType = AppointmentType,
-        ClientID = ClientIntegrationID,
-        ScheduedTime = ScheduledTime,
-        UnscheduledHeldItems = HeldItems,
-        ShippingLocation = ShippingBranch,
-        ShippingPhone = ContactPhone,
-        ShippingFax = ContactFax,
-        ShippingCustomField3 = ContactCustom3,
-        Weight = ProductWeight
+        DateRequested = 35
     }
 }

@@ -31,12 +31,5 @@ namespace ZALDETIA.TrackingShared
 		Explorer,
 		LineItemDetails,
 		ORDERMANAGEDWORKORDER,
-		NULL = None,
-		Default = None,
-		SALESORDER = SalesOrder,
-		LINEITEM = LineItem,
-		WORKORDER = WorkOrder,
-		ASSEMBLY = Assembly,
-		SHIPMENT = Shipment,
 	}
 }

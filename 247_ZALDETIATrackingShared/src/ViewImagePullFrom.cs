@@ -11,6 +11,5 @@ namespace ZALDETIA.TrackingShared
 		LineItemElseLineItemMaster,
 		WorkOrderOnly,
 		Both,
-		LineItemMasterOnly = LineItemMaster
 	}
 }

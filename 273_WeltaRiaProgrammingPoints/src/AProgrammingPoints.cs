@@ -1235,7 +1235,7 @@ namespace WeltaRia.ProgrammingPoints
 
 		public virtual bool PerformLeadTimeUpdate(PerformLeadTimeUpdateParams param)
 		{
-			DateTime leadTimesLastModified = param.AppObject.LocalDataAccess.GetSynchronizationTableLastModified(LocalSynchronizationTableType.ConfiguratorLeadTimes);
+			DateTime leadTimesLastModified = param.AppObject.LocalDataAccess.GetSynchronizationTableLastModified(LocalSynchronizationTableType.LeadTimeCodes);
 			return CheckIfLeadTimesOutOfDateForLine(param.LineItemMaster, leadTimesLastModified, param.Quote, param.AppObject);
 		}
 
@@ -4534,7 +4534,7 @@ namespace WeltaRia.ProgrammingPoints
 			// sets the prompt.
 			if (!param.PKUpdated && param.AppObject.AppConfig.GenerateLeadTimesLocally)
 			{
-				DateTime leadTimesLastModified = param.AppObject.LocalDataAccess.GetSynchronizationTableLastModified(LocalSynchronizationTableType.ConfiguratorLeadTimes);
+				DateTime leadTimesLastModified = param.AppObject.LocalDataAccess.GetSynchronizationTableLastModified(LocalSynchronizationTableType.LeadTimeCodes);
 
 				foreach (clsLineItemMaster lim in param.Quote.LineItemMasters)
 				{

@@ -9,8 +9,6 @@ namespace WeltaRia.ProgrammingPoints
         DoNotSave,
         ContinueSave,
         ContinueSaveWithoutPrompt,
-        SendQuote,
-        // Named by 009 (Form1).
-        Cancel = CancelClose, Discard = DoNotSave, Save = ContinueSave
+        SendQuote
     }
 }

@@ -23,6 +23,6 @@ namespace WeltaRia.ProgrammingPoints
         IsDealerLine = 0x100, IsLeadTimePriceProjected = 0x200, IsLockedLine = 0x400, IsOOSLine = 0x800, IsOutOfDate = 0x1000, MIN_PKVERSION = 0x2000,
         DealerPricingLogicHasChanged = 0x4000,
         // Named by 009 (Form1).
-        LeadTimes = LeadTimesOutOfDate, CultureChange = 0x8000, LineItemMissingPK = 0x10000, MissingPKDownload = 0x20000, PKVersionNotFound = 0x40000, Update = 0x80000
+        CultureChange = 0x8000, LineItemMissingPK = 0x10000, MissingPKDownload = 0x20000, PKVersionNotFound = 0x40000, Update = 0x80000
     }
 }

@@ -14,8 +14,6 @@ namespace WeltaRia.ProgrammingPoints
         /// <summary>
         /// Convert from custom specifications
         /// </summary>
-        FromLineToPart,
-        // The configurator's screens (132) name the part-to-line conversion so.
-        PartConfiguratorPartToLineItem = FromPartToLine
+        FromLineToPart
     }
 }

@@ -13,8 +13,6 @@ namespace WeltaRia.ProgrammingPoints
         LineIsLocked = 0x00008,
         CustomLogicSkip = 0x00010,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        CustomSkipUpdateMessageGiven = 0x20,
-        // 233's name for no reason to skip (the line is not locked).
-        NotLocked = None
+        CustomSkipUpdateMessageGiven = 0x20
     }
 }

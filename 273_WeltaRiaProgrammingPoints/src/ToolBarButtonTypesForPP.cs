@@ -22,6 +22,6 @@ namespace WeltaRia.ProgrammingPoints
         FindQuote = 14,
         CreateAlternate = 15,
         // Named by 009 (Form1).
-        Cert = Certify, Close = CloseQuote, Eng = Engineering, Save = SaveQuote, SaveAs = SaveQuoteAs, Copy = CopyQuote, New = NewQuote, Open = OpenQuote, Find = FindQuote, Leadtime = LeadTime, Booking = Book, ContractBook = 16, WiraButton
+        ContractBook = 16, WiraButton
     }
 }

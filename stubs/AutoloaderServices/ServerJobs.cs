@@ -150,7 +150,7 @@ namespace AutoloaderServices
                 return new object[] { "Success", "lastServerUpdate", DateTime.ParseExact(Value(oQuote, "lastserverupdate"), "yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture),
                     "hashCode", Regex.Replace((string)oQuote.Element("projectinfo"), @"\s*<(ProjectID|LastServerUpdate)>[^<]*</\1>", "").GetHashCode(), "success", true }; });
             // A project's lock (projects/PROJECTID.lock, its holder's user id), of a project the server holds: the user takes it
-            // when it is free, already the user's or stolen, and the answer is Unlocked (the user may edit) or LockedByAnotherUser,
+            // when it is free, already the user's or stolen, and the answer is NotLocked (the user may edit) or LockedByAnotherUser,
             // with the lock before the call (NotLocked, LockedByCurrentUser, LockedByAnotherUser, the client's LockReason).
             Handlers.Add("GetProjectLock", a => {
                 if (ProjectQuote(a["projectID"]) == null)

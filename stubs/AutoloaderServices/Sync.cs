@@ -76,7 +76,7 @@ namespace AutoloaderServices
             // them, by which the server knows the user; a call of no session this server gave is refused.
             Handlers.Add("SavePreferences", a => {
                 if (s_sCallSession == null || !s_oSessions.Contains(s_sCallSession))
-                    return new object[] { "UserIsNotLoggedIn" };
+                    return new object[] { "InvalidSessionID" };
                 Directory.CreateDirectory(Path.Combine(s_sFolder, "userpreferences"));
                 File.WriteAllText(Path.Combine(s_sFolder, "userpreferences", s_sCallSession + ".xml"), Inflated(a["data"]));
                 return new object[] { "Success" }; });

@@ -23,12 +23,12 @@ namespace Suite.Tests
             bool fileNotFound = false;
             clsQuotation quote;
 
-            data.Setup(d => d.QuoteLocked(id)).Returns(LockReason.LockedByUser);
+            data.Setup(d => d.QuoteLocked(id)).Returns(LockReason.LockedByCurrentUser);
             Assert.Equal(QuoteManager.LoadQuoteStatus.LockedByThisUser, manager.Load(id, out quote, locking, ref fileNotFound));
             Assert.Null(quote);
             data.Setup(d => d.QuoteLocked(id)).Returns(LockReason.LockedInDatabaseAndForProcessing);
             Assert.Equal(QuoteManager.LoadQuoteStatus.LockedForProcessing, manager.Load(id, out quote, locking, ref fileNotFound));
-            data.Setup(d => d.QuoteLocked(id)).Returns(LockReason.LockedByOtherUser);
+            data.Setup(d => d.QuoteLocked(id)).Returns(LockReason.LockedByAnotherUser);
             Assert.Equal(QuoteManager.LoadQuoteStatus.LockedByAnotherUser, manager.Load(id, out quote, locking, ref fileNotFound));
             data.Verify(d => d.LoadQuote(It.IsAny<Guid>()), Times.Never());
         }

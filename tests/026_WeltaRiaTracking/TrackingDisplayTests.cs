@@ -32,7 +32,7 @@ namespace Suite.Tests
                 var salesOrder = FindChild<TrackingDisplaySalesOrderControl>(display);
                 var shipment = FindChild<TrackingDisplayShipmentControl>(display);
 
-                display.ChangeControlView(DisplayOptions.SALESORDER);
+                display.ChangeControlView(DisplayOptions.SalesOrder);
                 Assert.True(salesOrder.Visible);
                 Assert.False(shipment.Visible);
 

@@ -78,7 +78,7 @@ namespace Suite.Tests
                 rc = new ZALDETIA.RemoteDataAccess.sQuote.QuoteService { Url = url + "quoteservice.asmx" }.GetUserFavorite("input-3", out output));
 
             Assert.Contains("<sInput>input-3</sInput>", request);
-            Assert.Equal(ReturnCodes.INVALIDSESSION, rc);
+            Assert.Equal(ReturnCodes.InvalidSessionID, rc);
             Assert.Equal("fav-7", output);
         }
     }

@@ -75,7 +75,7 @@ namespace Suite.Tests
             Assert.Equal(new[] { "Installer", "Crate" }, options.Rows.Cast<DataRow>().Select(r => (string)r["Question"]).ToArray());
             Assert.All(options.Rows.Cast<DataRow>(), r => Assert.Equal(DBNull.Value, r["QuestionBackendName"]));
             BrandedParadigmPlusDatabaseInfo asked = names.DatabaseInfos.First(i => i.QuestionID == Question);
-            Assert.Equal(BrandedParadigmPlusDatabaseInfoType.WindowGroupingQuestionsAnddAnswers, asked.InfoType);
+            Assert.Equal(BrandedParadigmPlusDatabaseInfoType.WrappingQnA, asked.InfoType);
             Assert.Same(options.Rows[0], Assert.Single(asked.AffectedDataRows));
             Assert.Equal(2, names.DatabaseInfos.Count);
         }

@@ -31,12 +31,12 @@ namespace Suite.Tests
                 bool unlocked = false;
 
                 remote.GetProjectLock(7, office.User.UserID, false, ref reason, ref previous);
-                Assert.Equal((LockReason.Unlocked, LockReason.NotLocked), (reason, previous));
+                Assert.Equal((LockReason.NotLocked, LockReason.NotLocked), (reason, previous));
                 remote.GetProjectLock(7, other, false, ref reason, ref previous);
-                Assert.Equal((LockReason.LockedByOtherUser, LockReason.LockedByOtherUser), (reason, previous));
+                Assert.Equal((LockReason.LockedByAnotherUser, LockReason.LockedByAnotherUser), (reason, previous));
                 remote.UnlockProject(7, ref unlocked);
                 remote.GetProjectLock(7, other, false, ref reason, ref previous);
-                Assert.Equal((LockReason.Unlocked, LockReason.NotLocked), (reason, previous));
+                Assert.Equal((LockReason.NotLocked, LockReason.NotLocked), (reason, previous));
                 remote.GetProjectLastServerUpdateAndHashCode(7, out DateTime changed, out int hash, out bool found);
                 Assert.Equal((quote.ProjectInfo.LastServerUpdate, quote.ProjectInfo.GetHashCode()), (changed, hash));
             }

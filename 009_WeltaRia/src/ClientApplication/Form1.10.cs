@@ -486,7 +486,7 @@ namespace WeltaRia.ClientApplication
 				{
 					LockReason lockReason = oDataAccess.QuoteLocked(gQuoteID); // BR08796
 					// The forced update runs only when no other session holds an edit lock.
-					if (lockReason == LockReason.UnLocked || lockReason == LockReason.ReadOnly)
+					if (lockReason == LockReason.NotLocked || lockReason == LockReason.ReadOnly)
 					{
 						OnUpdatePK(gQuoteID, false);
 					}

@@ -73,15 +73,15 @@ namespace WeltaRia.ClientApplication
                         // second time, even when the configured mode leaves reOrderAnswer at None.
                         bReOrderHandled = true;
                         DialogResult reOrderAnswer = DialogResult.None;
-                        if (eMode == BeforeCloseQuoteSaveMode.Save)
+                        if (eMode == BeforeCloseQuoteSaveMode.ContinueSave)
                         {
                             reOrderAnswer = DialogResult.Yes;
                         }
-                        else if (eMode == BeforeCloseQuoteSaveMode.Cancel)
+                        else if (eMode == BeforeCloseQuoteSaveMode.CancelClose)
                         {
                             reOrderAnswer = DialogResult.Cancel;
                         }
-                        else if (eMode == BeforeCloseQuoteSaveMode.Discard)
+                        else if (eMode == BeforeCloseQuoteSaveMode.DoNotSave)
                         {
                             reOrderAnswer = DialogResult.No;
                         }
@@ -128,11 +128,11 @@ namespace WeltaRia.ClientApplication
                     {
                         // Save is treated the same as Discard here, because saving is not possible
                         // for a booked quote in this configuration.
-                        if ((eMode == BeforeCloseQuoteSaveMode.Save) || (eMode == BeforeCloseQuoteSaveMode.Discard))
+                        if ((eMode == BeforeCloseQuoteSaveMode.ContinueSave) || (eMode == BeforeCloseQuoteSaveMode.DoNotSave))
                         {
                             dlgAnswer = DialogResult.OK;
                         }
-                        else if (eMode == BeforeCloseQuoteSaveMode.Cancel)
+                        else if (eMode == BeforeCloseQuoteSaveMode.CancelClose)
                         {
                             dlgAnswer = DialogResult.Cancel;
                         }
@@ -157,15 +157,15 @@ namespace WeltaRia.ClientApplication
                     else
                     {
                         DialogResult dlgAnswerNew;
-                        if (eMode == BeforeCloseQuoteSaveMode.Save)
+                        if (eMode == BeforeCloseQuoteSaveMode.ContinueSave)
                         {
                             dlgAnswerNew = DialogResult.Yes;
                         }
-                        else if (eMode == BeforeCloseQuoteSaveMode.Discard)
+                        else if (eMode == BeforeCloseQuoteSaveMode.DoNotSave)
                         {
                             dlgAnswerNew = DialogResult.No;
                         }
-                        else if (eMode == BeforeCloseQuoteSaveMode.Cancel)
+                        else if (eMode == BeforeCloseQuoteSaveMode.CancelClose)
                         {
                             dlgAnswerNew = DialogResult.Cancel;
                         }
@@ -278,7 +278,7 @@ namespace WeltaRia.ClientApplication
                 }
                 else if (!bReOrderHandled)
                 {
-                    if (eMode == BeforeCloseQuoteSaveMode.Cancel)
+                    if (eMode == BeforeCloseQuoteSaveMode.CancelClose)
                     {
                         blnAnswer = false;
                     }

@@ -80,7 +80,7 @@ namespace WeltaRia.ClientApplication {
             return RunUpdatePK(quote, null, // Lead times call the projection, they don't set forexceedresources which is the cause of the null below
                          true, true, false, false, false,
                          false, false, false, false, CultureInfo.InvariantCulture.LCID, updateLocation,
-                         LineItemsOutOfDateReason.LeadTimes, false, out exceededResources, false, false, false,
+                         LineItemsOutOfDateReason.LeadTimesOutOfDate, false, out exceededResources, false, false, false,
                          CultureInfo.CurrentCulture.LCID) == DialogResult.OK;
         }
 

@@ -706,11 +706,11 @@ namespace WeltaRia.ClientApplication
             List<ProgrammingPoints.ToolBarButtonTypesForPP> oEnabledList1 =
                 new List<ProgrammingPoints.ToolBarButtonTypesForPP>();
             if (this.toolBarButtonSaveQuote.Enabled)
-                oEnabledList1.Add(ProgrammingPoints.ToolBarButtonTypesForPP.Save);
+                oEnabledList1.Add(ProgrammingPoints.ToolBarButtonTypesForPP.SaveQuote);
             if (this.toolBarButtonSaveQuoteAs.Enabled)
-                oEnabledList1.Add(ProgrammingPoints.ToolBarButtonTypesForPP.SaveAs);
+                oEnabledList1.Add(ProgrammingPoints.ToolBarButtonTypesForPP.SaveQuoteAs);
             if (this.toolBarButtonLeadTime.Enabled)
-                oEnabledList1.Add(ProgrammingPoints.ToolBarButtonTypesForPP.Leadtime);
+                oEnabledList1.Add(ProgrammingPoints.ToolBarButtonTypesForPP.LeadTime);
             if (this.toolBarButtonOrder.Enabled)
                 oEnabledList1.Add(ProgrammingPoints.ToolBarButtonTypesForPP.Order);
             if (this.toolBarButtonCertify.Enabled)
@@ -718,14 +718,14 @@ namespace WeltaRia.ClientApplication
             if (this.IsPrintingEnabled)
                 oEnabledList1.Add(ProgrammingPoints.ToolBarButtonTypesForPP.Print);
             if (this.toolBarButtonEngineering.Enabled)
-                oEnabledList1.Add(ProgrammingPoints.ToolBarButtonTypesForPP.Eng);
+                oEnabledList1.Add(ProgrammingPoints.ToolBarButtonTypesForPP.Engineering);
             if (this.toolBarButtonContractBook.Enabled)
             {
-                // The list distinguishes Booking from Contract only by the caption. The caption
+                // The list distinguishes Book from Contract only by the caption. The caption
                 // must be set before this list is built.
                 if (this.toolBarButtonContractBook.Text == AppObject.AppConfig.BookingButtonName)
                 {
-                    oEnabledList1.Add(ProgrammingPoints.ToolBarButtonTypesForPP.Booking);
+                    oEnabledList1.Add(ProgrammingPoints.ToolBarButtonTypesForPP.Book);
                 }
                 else
                 {
@@ -733,7 +733,7 @@ namespace WeltaRia.ClientApplication
                 }
             }
             if (this.toolBarButtonCloseQuote.Enabled)
-                oEnabledList1.Add(ProgrammingPoints.ToolBarButtonTypesForPP.Close);
+                oEnabledList1.Add(ProgrammingPoints.ToolBarButtonTypesForPP.CloseQuote);
             return oEnabledList1;
         }
 

@@ -52,13 +52,13 @@ namespace WeltaRia.ClientApplication
                         case ToolBarButtonTypesForPP.WiraButton:
                             toolBarButtonContractBook.Visible = fVisibility;
                             break;
-                        case ToolBarButtonTypesForPP.Cert:
+                        case ToolBarButtonTypesForPP.Certify:
                             toolBarButtonCertify.Visible = fVisibility;
                             break;
-                        case ToolBarButtonTypesForPP.Close:
+                        case ToolBarButtonTypesForPP.CloseQuote:
                             toolBarButtonCloseQuote.Visible = fVisibility;
                             break;
-                        case ToolBarButtonTypesForPP.Eng:
+                        case ToolBarButtonTypesForPP.Engineering:
                             toolBarButtonEngineering.Visible = fVisibility;
                             break;
                         case ToolBarButtonTypesForPP.LeadTime:
@@ -73,29 +73,29 @@ namespace WeltaRia.ClientApplication
                             toolBarButtonPrintNoDropdown.Visible = fVisibility;
                             mnuPrintReport.Visible = fVisibility;
                             break;
-                        case ToolBarButtonTypesForPP.Save:
+                        case ToolBarButtonTypesForPP.SaveQuote:
                             toolBarButtonSaveQuote.Visible = fVisibility;
                             break;
-                        case ToolBarButtonTypesForPP.SaveAs:
+                        case ToolBarButtonTypesForPP.SaveQuoteAs:
                             toolBarButtonSaveQuoteAs.Visible = fVisibility;
                             break;
                         case ToolBarButtonTypesForPP.SendQuote:
                             toolBarButtonSendQuote.Visible = fVisibility;
                             break;
-                        case ToolBarButtonTypesForPP.Copy:
+                        case ToolBarButtonTypesForPP.CopyQuote:
                             toolBarButtonCopyQuote.Visible = fVisibility;
                             break;
-                        case ToolBarButtonTypesForPP.New:
+                        case ToolBarButtonTypesForPP.NewQuote:
                             toolBarButtonNewQuote.Visible = fVisibility;
                             if (menuItemFileNewQuote != null)
                             {
                                 menuItemFileNewQuote.Visible = fVisibility;
                             }
                             break;
-                        case ToolBarButtonTypesForPP.Open:
+                        case ToolBarButtonTypesForPP.OpenQuote:
                             toolBarButtonOpenQuote.Visible = fVisibility;
                             break;
-                        case ToolBarButtonTypesForPP.Find:
+                        case ToolBarButtonTypesForPP.FindQuote:
                             toolBarButtonFindQuote.Visible = fVisibility;
                             if (mnuQuickFind != null)
                             {
@@ -127,13 +127,13 @@ namespace WeltaRia.ClientApplication
                     case ToolBarButtonTypesForPP.WiraButton:
                         toolBarButtonContractBook.Enabled = enable;
                         break;
-                    case ToolBarButtonTypesForPP.Cert:
+                    case ToolBarButtonTypesForPP.Certify:
                         toolBarButtonCertify.Enabled = enable;
                         break;
-                    case ToolBarButtonTypesForPP.Close:
+                    case ToolBarButtonTypesForPP.CloseQuote:
                         toolBarButtonCloseQuote.Enabled = enable;
                         break;
-                    case ToolBarButtonTypesForPP.Eng:
+                    case ToolBarButtonTypesForPP.Engineering:
                         toolBarButtonEngineering.Enabled = enable;
                         break;
                     case ToolBarButtonTypesForPP.LeadTime:
@@ -147,29 +147,29 @@ namespace WeltaRia.ClientApplication
                         // the controls directly.
                         EnablePrinting(enable);
                         break;
-                    case ToolBarButtonTypesForPP.Save:
+                    case ToolBarButtonTypesForPP.SaveQuote:
                         toolBarButtonSaveQuote.Enabled = enable;
                         break;
-                    case ToolBarButtonTypesForPP.SaveAs:
+                    case ToolBarButtonTypesForPP.SaveQuoteAs:
                         toolBarButtonSaveQuoteAs.Enabled = enable;
                         break;
                     case ToolBarButtonTypesForPP.SendQuote:
                         toolBarButtonSendQuote.Enabled = enable;
                         break;
-                    case ToolBarButtonTypesForPP.Copy:
+                    case ToolBarButtonTypesForPP.CopyQuote:
                         toolBarButtonCopyQuote.Enabled = enable;
                         break;
-                    case ToolBarButtonTypesForPP.New:
+                    case ToolBarButtonTypesForPP.NewQuote:
                         toolBarButtonNewQuote.Enabled = enable;
                         if (menuItemFileNewQuote != null)
                         {
                             menuItemFileNewQuote.Enabled = enable;
                         }
                         break;
-                    case ToolBarButtonTypesForPP.Open:
+                    case ToolBarButtonTypesForPP.OpenQuote:
                         toolBarButtonOpenQuote.Enabled = enable;
                         break;
-                    case ToolBarButtonTypesForPP.Find:
+                    case ToolBarButtonTypesForPP.FindQuote:
                         toolBarButtonFindQuote.Enabled = enable;
                         if (mnuQuickFind != null)
                         {

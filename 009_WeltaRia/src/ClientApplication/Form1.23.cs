@@ -387,7 +387,7 @@ namespace WeltaRia.ClientApplication
             // case shows the autoloader's own text. Results not listed below leave bRet true.
             string ResultString = AutoloaderMgr.PKDownloadResultHelper.GetPKDownloadResultErrorString(PKRes);
 
-            if (PKRes == AutoloaderMgr.PKDownloadResult.Failure) {
+            if (PKRes == AutoloaderMgr.PKDownloadResult.Fail) {
                 ZALDETIABox.Show(ResultString, CenterpointResources.Strings.Error);
                 bRet = false;
             } else if (PKRes == AutoloaderMgr.PKDownloadResult.Fatal) {

@@ -88,7 +88,7 @@ namespace WeltaRia.ClientApplication {
             LockReason lockReason = (LockReason)lockCode;
             switch (lockReason) {
               case LockReason.NotLocked:
-              case LockReason.LockedByUser:
+              case LockReason.LockedByCurrentUser:
                 // Only one integration process may run at a time.
                 if (ClientIntegrationOnDemandConfig.IsIntegrationRunning() == false) {
                   var frmRunIntegration = new RunBaseCampIntegration(Icon, configData, quote, this.AppObject, sAppPath);

@@ -894,7 +894,7 @@ namespace WeltaRia.ClientApplication
             // The wait cursor set by the caller is reset here, before any Yes/No prompt can
             // appear.
             Cursor.Current = Cursors.Default;
-            if (retcode == ReturnCodes.SUCCESS && relatedQuotesList.Count > 0)
+            if (retcode == ReturnCodes.Success && relatedQuotesList.Count > 0)
             {
                string message = string.Format(CenterpointResources.Strings.QuotesYouHaveSelectedHaveParentChildQuotesThatYouDoNotHaveOnYourMachineWouldYouLikeToImportThemAlso, AppObject.AppConfig.SystemNameRetailQuoteSingularCaps, AppObject.AppConfig.SystemNameRetailQuotePlural);
                // Import without asking when the stored choice is WITHPROMPT, or when it is still
@@ -944,7 +944,7 @@ namespace WeltaRia.ClientApplication
                   copiedFromCache = true;
                }
             }
-            else if (AppObject.RemoteDataAccess.GetQuoteLastUpdated(quoteID, ref serverLastUpdated) == ReturnCodes.SUCCESS)
+            else if (AppObject.RemoteDataAccess.GetQuoteLastUpdated(quoteID, ref serverLastUpdated) == ReturnCodes.Success)
             {
                quote.LastServerUpdate = serverLastUpdated;
                if (AppObject.LocalDataAccess.LoadQuoteFromCache(ref quote, loadQuoteInfoOnly))

@@ -348,7 +348,7 @@ namespace WeltaRia.ClientApplication {
         ********************************************************************************/
         private void menuItemTouchQuote_Click(object sender, EventArgs e) {
             // The UI to restart as is recorded before closing, so that the close can act on it.
-            this.NextQuotingAppUI = QuotingApplicationUI.Touch;
+            this.NextQuotingAppUI = QuotingApplicationUI.TouchQuoteForWindows;
             this.Close();
         }//menuItemTouchQuote_Click
 

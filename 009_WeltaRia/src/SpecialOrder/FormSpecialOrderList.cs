@@ -2021,9 +2021,9 @@ namespace WeltaRia.SpecialOrder
 			ZALDETIA.IDataAccess.LockReason iLock = AppObject.RemoteDataAccessSQL.QuoteLocked(QuoteID);
 			switch (iLock)
 			{
-				case ZALDETIA.IDataAccess.LockReason.LOCKED_BY_SAME_USER:
+				case ZALDETIA.IDataAccess.LockReason.LockedByCurrentUser:
 					break;
-				case ZALDETIA.IDataAccess.LockReason.LOCKED_BY_OTHER_USER:
+				case ZALDETIA.IDataAccess.LockReason.LockedByAnotherUser:
                     {
                         rtnValue = false;
                         string sUsername = AppObject.RemoteDataAccessSQL.GetLockUserName(QuoteID);
@@ -2033,7 +2033,7 @@ namespace WeltaRia.SpecialOrder
 					break;
 				case ZALDETIA.IDataAccess.LockReason.LOCKED_BY_3PP:
 				case ZALDETIA.IDataAccess.LockReason.LOCKED_UPDATE_PENDING:
-				case ZALDETIA.IDataAccess.LockReason.LOCKED_IN_PROCESS:
+				case ZALDETIA.IDataAccess.LockReason.LockedForProcessing:
 				default:
                     {
                         rtnValue = false;

@@ -419,7 +419,7 @@ namespace ZALDETIA.GeneralUI
                 {
                     // A failed delete is reported but the save below still runs.
                     rc = m_oAppObject.RemoteDataAccess.InstallationCategoriesDelete(m_alDeletedCategories);
-                    if (rc != ReturnCodes.SuccessNoErrors)
+                    if (rc != ReturnCodes.Success)
                     {
                         MessageBox.Show(String.Format(Strings.ErrorMessageWhenDeletingInstallationCategoriesOverWebService,
                             rc.ToString(), Environment.NewLine),
@@ -428,7 +428,7 @@ namespace ZALDETIA.GeneralUI
                 }
 
                 rc = m_oAppObject.RemoteDataAccess.SaveInstallationCategoryList(m_alInstallCategories);
-                if (rc != ReturnCodes.SuccessNoErrors)
+                if (rc != ReturnCodes.Success)
                 {
                     MessageBox.Show(String.Format(Strings.ErrorMessageWhenSavingInstallationCategoriesOverWebService,
                         rc.ToString(), Environment.NewLine),
@@ -437,7 +437,7 @@ namespace ZALDETIA.GeneralUI
 
                 rc = m_oAppObject.RemoteDataAccess.GetInstallationCategories(ref m_alInstallCategories, false,
                     m_iInstallChargeLicenseID, m_oAppObject.AppConfig.EnableInstallChargeFiltering);
-                if (rc != ReturnCodes.SuccessNoErrors)
+                if (rc != ReturnCodes.Success)
                 {
                     MessageBox.Show(String.Format(Strings.ErrorMessageWhenLoadingInstallationCategoriesOverWebService,
                         rc.ToString(), Environment.NewLine),

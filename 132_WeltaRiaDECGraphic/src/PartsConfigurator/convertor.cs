@@ -332,7 +332,7 @@ namespace WeltaRia.DecGraphic.PartsConfigurator
             // Custom conversion runs last so it sees, and may override, every value set above.
             if(applicationObject != null && programmingPoints != null)
             {
-                PartsConfiguratorCustomConversionParam pccc = new PartsConfiguratorCustomConversionParam(applicationObject, oLI, Part.GetProgrammingPointsPart(part, DAClient), PartsConfiguratorCustomConversionDirection.PartConfiguratorPartToLineItem, Quote);
+                PartsConfiguratorCustomConversionParam pccc = new PartsConfiguratorCustomConversionParam(applicationObject, oLI, Part.GetProgrammingPointsPart(part, DAClient), PartsConfiguratorCustomConversionDirection.FromPartToLine, Quote);
                 programmingPoints.PartsConfiguratorCustomConversion(pccc);
             }
             return oLIM;

@@ -626,7 +626,7 @@ namespace ZALDETIA.GlobalChanges
                         // A locked line still gets the series change. It only loses the line-level
                         // update logic.
                         SkipUpdateLineReason reason = AProgrammingPoints.SkipUpdateLockedLine(lim, false, this.ProgrammingPoints, out unusedVariable);
-                        applyLineLevel = reason == SkipUpdateLineReason.NotLocked;
+                        applyLineLevel = reason == SkipUpdateLineReason.None;
                     }
 
                     // Call the applyGlobalChange series to the line.

@@ -75,7 +75,7 @@ namespace CenterpointMain
 
          try
          {
-            QuotingApplicationUI QuotingAppUI = QuotingApplicationUI.NotSpecified;
+            QuotingApplicationUI QuotingAppUI = QuotingApplicationUI.Unspecified;
             if (args != null)
             {
                foreach (var arg in args)
@@ -87,7 +87,7 @@ namespace CenterpointMain
                         break;
 
                      case "runtouchquote":
-                        QuotingAppUI = QuotingApplicationUI.TouchQuote;
+                        QuotingAppUI = QuotingApplicationUI.TouchQuoteForWindows;
                         break;
                   }
                }
@@ -109,18 +109,18 @@ namespace CenterpointMain
             if (!loginProcessData.AutoloaderProcess && loginProcessData.Sync)
             {
                m_bIsSilentMode = true;
-               LoginStatus loginStatus = LoginStatus.Successful;
+               LoginStatus loginStatus = LoginStatus.Success;
                clsAuthenticate.IsAnotherSessionRunning(ref loginStatus);
-               if (loginStatus == LoginStatus.MultipleSessionsNotAllowed)
+               if (loginStatus == LoginStatus.AlreadyLoggedIn)
                   Environment.Exit(0);
             }
             if (!loginProcessData.AutoloaderProcess && m_bIsColdStartHelper)
             {
                m_bIsSilentMode = true;
                m_bIsColdStartHelper = true;
-               LoginStatus loginStatus = LoginStatus.Successful;
+               LoginStatus loginStatus = LoginStatus.Success;
                clsAuthenticate.IsAnotherSessionRunning(ref loginStatus);
-               if (loginStatus == LoginStatus.MultipleSessionsNotAllowed)
+               if (loginStatus == LoginStatus.AlreadyLoggedIn)
                   Environment.Exit(0);
             }
 
@@ -345,10 +345,10 @@ namespace CenterpointMain
                AppObject.User.Password = loginProcessData.Password;
                AppObject.User.LocalMode = false;
                clsAuthenticate.SyncAllInternalUsersExitCodes exitCode;
-               if (LoginAuthenticator.AuthenticateUser(AppObject.User, null, AuthApplications.Centerpoint) == LoginStatus.Successful)
+               if (LoginAuthenticator.AuthenticateUser(AppObject.User, null, AuthApplications.Centerpoint) == LoginStatus.Success)
                   exitCode = LoginAuthenticator.SyncAllInternalUsers();
                else
-                  exitCode = clsAuthenticate.SyncAllInternalUsersExitCodes.SyncInternalUsersExceptionOccurredOnLogin;
+                  exitCode = clsAuthenticate.SyncAllInternalUsersExitCodes.AuthenticationFailed;
                //Call it nicely
                Environment.Exit(Convert.ToInt32(exitCode));
             }
@@ -630,7 +630,7 @@ namespace CenterpointMain
             if (perform_login_logic && FormEULA.CheckAndShowEULA(AppObject) == false)
             {
                perform_login_logic = false;
-               Environment.Exit(Convert.ToInt32(clsAuthenticate.SyncAllInternalUsersExitCodes.EULAWasNotAccepted));
+               Environment.Exit(Convert.ToInt32(clsAuthenticate.SyncAllInternalUsersExitCodes.UserDeclinedEULA));
             }
 
             //now open the main form unless the login did not succeed
@@ -641,16 +641,16 @@ namespace CenterpointMain
                else if (AppObject.User.ValidateSecurity("UseTouchQuoteForWindowsAndCenterpointApplications"))
                {
                   //command-line argument has the priority
-                  if (QuotingAppUI == QuotingApplicationUI.NotSpecified)
+                  if (QuotingAppUI == QuotingApplicationUI.Unspecified)
                   {
                      if (AppObject.User.ValidateSecurity("DefaultQuotingApplicationIsTouchQuote"))
-                        QuotingAppUI = QuotingApplicationUI.TouchQuote;
+                        QuotingAppUI = QuotingApplicationUI.TouchQuoteForWindows;
                      else
                         QuotingAppUI = QuotingApplicationUI.CenterPoint;
                   }
                }
                else if (AppObject.User.ValidateSecurity("UseTouchQuoteForWindowsApplication"))
-                  QuotingAppUI = QuotingApplicationUI.TouchQuote;
+                  QuotingAppUI = QuotingApplicationUI.TouchQuoteForWindows;
                else
                   QuotingAppUI = QuotingApplicationUI.CenterPoint;
                //keep switching between the user interfaces while one asks for another

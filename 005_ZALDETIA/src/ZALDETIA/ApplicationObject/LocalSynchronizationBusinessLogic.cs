@@ -76,7 +76,7 @@ namespace ZALDETIA.ApplicationObject
             GroupList oGroupList = new GroupList();
 
             //get the combined group list
-            if (m_oRemoteDataAccess.FillGroupsClass(ref oGroupList, m_oSyncUser.UserID, m_oSyncUser.Password) == APIC.AOK)
+            if (m_oRemoteDataAccess.FillGroupsClass(ref oGroupList, m_oSyncUser.UserID, m_oSyncUser.Password) == APIC.Success)
             {
                 if (oGroupList != null && oGroupList.Count > 0)
                 {
@@ -132,7 +132,7 @@ namespace ZALDETIA.ApplicationObject
             if (m_oRemoteDataAccess.FillPreferencesGlobalChangesClass(ref oPrefGlobalList, m_oSyncUser.UserID,
                                                         m_oSyncUser.Password, out piecesToTranslatePreferences,
                                                         out piecesToTranslateGlobalChanges, out prefsLastUpdated, out
-                                                        globalChangesLastUpdated) == APIC.AOK)
+                                                        globalChangesLastUpdated) == APIC.Success)
             {
                 if (oPrefGlobalList != null && oPrefGlobalList.Count > 0)
                 {
@@ -198,7 +198,7 @@ namespace ZALDETIA.ApplicationObject
             LogSyncMessage("Loading ClientsToReports xml to sync");
             // No category check; Guid.Empty asks for all client-to-report rows. The XML is saved
             // even when empty.
-            if (m_oRemoteDataAccess.DoGetClientsToReports(ref sClientsToReports, Guid.Empty) == APIC.AOK)
+            if (m_oRemoteDataAccess.DoGetClientsToReports(ref sClientsToReports, Guid.Empty) == APIC.Success)
             {
                 if (!String.IsNullOrEmpty(sClientsToReports))
                 {
@@ -230,7 +230,7 @@ namespace ZALDETIA.ApplicationObject
             ReportAssociations reportAssociationCollection = new ReportAssociations();
 
             // No category check; the association setting is always downloaded and written.
-            if (m_oRemoteDataAccess.DoGetClientsToReportsAssociationSetting(out reportAssociationCollection) == APIC.AOK)
+            if (m_oRemoteDataAccess.DoGetClientsToReportsAssociationSetting(out reportAssociationCollection) == APIC.Success)
             {
                 if (reportAssociationCollection != null && reportAssociationCollection.Count > 0)
                 {
@@ -258,7 +258,7 @@ namespace ZALDETIA.ApplicationObject
             bool bErrorCondition = false;
 
             //Determine local login synchronization categories to synchronize
-            if (m_oRemoteDataAccess.GetLoginSynchronizationCategories(!m_oSyncUser.Manufacturer, !skipClientSync, isOnlyClientSync, vendor, out loginSynchronizationCategories) != APIC.AOK)
+            if (m_oRemoteDataAccess.GetLoginSynchronizationCategories(!m_oSyncUser.Manufacturer, !skipClientSync, isOnlyClientSync, vendor, out loginSynchronizationCategories) != APIC.Success)
             {
                 bErrorCondition = true;
                 errorMessage = "Failed to download login synchronization categories from the server";
@@ -274,13 +274,13 @@ namespace ZALDETIA.ApplicationObject
             bool bErrorCondition = false;
             APIC enmReturnCode;
             // The Sync methods below share a pattern. When the category bit is off, the code acts
-            // as if the server returned AOK with the initial collection, and the local save still
+            // as if the server returned Success with the initial collection, and the local save still
             // runs with it.
             List<AccessoryManagementInformation> oAccessoryManagementCollection = new List<AccessoryManagementInformation>();
 
-            // With AccessorySetup off, the empty list made above is passed on, so the local store
+            // With AccessoryManagement off, the empty list made above is passed on, so the local store
             // still gets called with zero rows.
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.AccessorySetup) == LoginSynchronizationCategories.AccessorySetup)
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.AccessoryManagement) == LoginSynchronizationCategories.AccessoryManagement)
             {
                 //download the list of accessories
                 LogSyncMessage("Loading AccessoryManagementList to sync");
@@ -288,10 +288,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 //Add the list of accessories to the local database
                 if (oAccessoryManagementCollection != null && oAccessoryManagementCollection.Count > 0)
@@ -322,18 +322,18 @@ namespace ZALDETIA.ApplicationObject
 
             DiscountCodeList discountCodeCollection = new DiscountCodeList();
 
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.DiscountCodesForUser) == LoginSynchronizationCategories.DiscountCodesForUser)
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.DiscountCodes) == LoginSynchronizationCategories.DiscountCodes)
             {
                 LogSyncMessage("Loading DiscountCodes to sync");
                 enmReturnCode = m_oRemoteDataAccess.FillDiscountCodes(ref discountCodeCollection);
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (discountCodeCollection != null && discountCodeCollection.Count > 0)
                 {
@@ -370,10 +370,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (customerPricesCollection != null && customerPricesCollection.Count > 0)
                 {
@@ -403,17 +403,17 @@ namespace ZALDETIA.ApplicationObject
 
             NameGUIDList licensedApps = new NameGUIDList();
 
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.LicensedApplications) == LoginSynchronizationCategories.LicensedApplications)
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.Licenses) == LoginSynchronizationCategories.Licenses)
             {
                 LogSyncMessage("Loading LicensedApplications to sync");
                 enmReturnCode = m_oRemoteDataAccess.GetLicensedApplications(ref licensedApps);
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (licensedApps != null && licensedApps.Count > 0)
                 {
@@ -445,8 +445,8 @@ namespace ZALDETIA.ApplicationObject
         {
             bool bErrorCondition = false;
 
-            // With FavoriteData off, nothing runs and the method returns true.
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.FavoriteData) == LoginSynchronizationCategories.FavoriteData)
+            // With MyFavorites off, nothing runs and the method returns true.
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.MyFavorites) == LoginSynchronizationCategories.MyFavorites)
             {
                 try
                 {
@@ -470,7 +470,7 @@ namespace ZALDETIA.ApplicationObject
                         Favorites oSyncFavs = new Favorites();
 
                         //sync any local changes to the server
-                        if (m_oRemoteDataAccess.GetUserSyncFavorites(oLocalFavs, m_oSyncUser.UserID, oSyncFavs) == APIC.AOK && oSyncFavs.Count > 0)
+                        if (m_oRemoteDataAccess.GetUserSyncFavorites(oLocalFavs, m_oSyncUser.UserID, oSyncFavs) == APIC.Success && oSyncFavs.Count > 0)
                         {
                             //sync any server changes to local system
                             foreach (Favorite fav in oSyncFavs)
@@ -491,7 +491,7 @@ namespace ZALDETIA.ApplicationObject
                             {
                                 Favorite serverFav = new Favorite();
 
-                                if (m_oRemoteDataAccess.GetUserFavorite(fav.FavoriteID, serverFav, true) == APIC.AOK)
+                                if (m_oRemoteDataAccess.GetUserFavorite(fav.FavoriteID, serverFav, true) == APIC.Success)
                                 {
                                     serverFav.UserAction = FavoriteActions.New;
                                     m_oLocalDataAccess.SaveFavoriteFile(serverFav);
@@ -506,7 +506,7 @@ namespace ZALDETIA.ApplicationObject
                         // it was and is not an error.
                         Favorites oServerFavorites = new Favorites();
 
-                        if (m_oRemoteDataAccess.GetAllUserFavorites(m_oSyncUser.UserID, oServerFavorites, true) == APIC.AOK && oServerFavorites.Count > 0)
+                        if (m_oRemoteDataAccess.GetAllUserFavorites(m_oSyncUser.UserID, oServerFavorites, true) == APIC.Success && oServerFavorites.Count > 0)
                         {
                             sMessage = "Syncing Favorites records";
                             if (oLogUtility != null)
@@ -550,10 +550,10 @@ namespace ZALDETIA.ApplicationObject
             else
             {
                 branchCollection = new ShippingBranchList();
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (branchCollection != null && branchCollection.Count > 0)
                 {
@@ -592,10 +592,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (trainingDataCollection != null && trainingDataCollection.Count > 0)
                 {
@@ -634,7 +634,7 @@ namespace ZALDETIA.ApplicationObject
                 LogSyncMessage("Loading ProductTypes to sync");
                 string sDataForLocalSync;
                 enmReturnCode = m_oRemoteDataAccess.GetDataForLocalSync(new LocalSyncOptions(LocalSyncType.ProductTypes).GetSerialization(), out sDataForLocalSync);
-                if (enmReturnCode == APIC.AOK)
+                if (enmReturnCode == APIC.Success)
                 {
                     productTypeCollection = new ProductTypeList();
                     productTypeCollection.LoadSerialization(sDataForLocalSync);
@@ -646,11 +646,11 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
                 productTypeCollection = new ProductTypeList();
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 // A single leading "Not Specified" entry counts as no data for logging. It is
                 // still saved.
@@ -683,12 +683,12 @@ namespace ZALDETIA.ApplicationObject
 
             HeldItemTypeList heldItemCollection = null;
 
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.HeldItem) == LoginSynchronizationCategories.HeldItem)
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.HeldItemTypes) == LoginSynchronizationCategories.HeldItemTypes)
             {
                 LogSyncMessage("Loading HeldItems to sync");
                 string sDataForLocalSync;
                 enmReturnCode = m_oRemoteDataAccess.GetDataForLocalSync(new LocalSyncOptions(LocalSyncType.HeldItems).GetSerialization(), out sDataForLocalSync);
-                if (enmReturnCode == APIC.AOK)
+                if (enmReturnCode == APIC.Success)
                 {
                     heldItemCollection = new HeldItemTypeList();
                     heldItemCollection.LoadSerialization(sDataForLocalSync);
@@ -696,11 +696,11 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
                 heldItemCollection = new HeldItemTypeList();
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (heldItemCollection != null && heldItemCollection.Count > 0)
                 {
@@ -742,10 +742,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (warrantyCollection != null && warrantyCollection.Count > 0)
                 {
@@ -788,10 +788,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (warrantyLengthCollection != null && warrantyLengthCollection.Count > 0)
                 {
@@ -826,17 +826,17 @@ namespace ZALDETIA.ApplicationObject
             APIC enmReturnCode;
 
             ZALDETIA.CommonLibrary.Quotation.ProjectConfigQuestionList projectConfigQuestionCollection = new ZALDETIA.CommonLibrary.Quotation.ProjectConfigQuestionList();
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.ProjectQuestionConfigurations) == LoginSynchronizationCategories.ProjectQuestionConfigurations)
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.ProjectsQandAConfig) == LoginSynchronizationCategories.ProjectsQandAConfig)
             {
                 LogSyncMessage("Loading ProjectQuestionsConfig to sync");
                 enmReturnCode = m_oRemoteDataAccess.LoadProjectQuestionsConfig(ref projectConfigQuestionCollection);
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (projectConfigQuestionCollection != null && projectConfigQuestionCollection.Count > 0)
                 {
@@ -868,9 +868,9 @@ namespace ZALDETIA.ApplicationObject
         public bool SyncExcludedDates(ref string errorMessage, LoginSynchronizationCategories loginSynchronizationCategories)
         {
             bool bErrorCondition = false;
-            // Starts at AOK, so with the category off the empty list falls through to the local
+            // Starts at Success, so with the category off the empty list falls through to the local
             // save without an else branch.
-            APIC enmReturnCode = APIC.AOK;
+            APIC enmReturnCode = APIC.Success;
 
             ExcludedDatesList excludedDatesCollection = new ExcludedDatesList();
             if ((loginSynchronizationCategories & LoginSynchronizationCategories.ExcludedDates) == LoginSynchronizationCategories.ExcludedDates)
@@ -880,7 +880,7 @@ namespace ZALDETIA.ApplicationObject
                 enmReturnCode = m_oRemoteDataAccess.FillExcludedDates(ref excludedDatesCollection);
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (excludedDatesCollection != null && excludedDatesCollection.Count > 0)
                 {
@@ -913,17 +913,17 @@ namespace ZALDETIA.ApplicationObject
             // the method returns true without touching the local table.
             if (m_oAppConfig.ClientTaxCodeLocation == ClientTaxCodeLocations.HostServer)
             {
-                if ((loginSynchronizationCategories & LoginSynchronizationCategories.ClientTaxCodes) == LoginSynchronizationCategories.ClientTaxCodes)
+                if ((loginSynchronizationCategories & LoginSynchronizationCategories.ClientsTaxCodes) == LoginSynchronizationCategories.ClientsTaxCodes)
                 {
                     LogSyncMessage("Loading ClientTaxCodes to sync");
                     enmReturnCode = m_oRemoteDataAccess.FillClientTaxCodes(ref clientTaxCodeCollection);
                 }
                 else
                 {
-                    enmReturnCode = APIC.AOK;
+                    enmReturnCode = APIC.Success;
                 }
 
-                if (enmReturnCode == APIC.AOK)
+                if (enmReturnCode == APIC.Success)
                 {
                     if (clientTaxCodeCollection != null && clientTaxCodeCollection.Count > 0)
                     {
@@ -962,11 +962,11 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oDVList != null && oDVList.Count > 0)
                 {
@@ -1007,11 +1007,11 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oPKVendors != null && oPKVendors.Count > 0)
                 {
@@ -1044,18 +1044,18 @@ namespace ZALDETIA.ApplicationObject
             //place holder for user info
             WorkflowStatusList oWSList = new WorkflowStatusList();
 
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.WorkflowStatus) == LoginSynchronizationCategories.WorkflowStatus)
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.WorkflowStatuses) == LoginSynchronizationCategories.WorkflowStatuses)
             {
                 LogSyncMessage("Loading WorkflowStatuses to sync");
                 enmReturnCode = m_oRemoteDataAccess.FillWorkflowStatuses(ref oWSList);
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oWSList != null && oWSList.Count > 0)
                 {
@@ -1096,11 +1096,11 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oWGList != null && oWGList.Count > 0)
                 {
@@ -1146,7 +1146,7 @@ namespace ZALDETIA.ApplicationObject
             RemoteDataAccessGetMiscDataParam miscDataContainer = new RemoteDataAccessGetMiscDataParam();
 
             //get the delta for missed updates to Brands, EnvironmentInfo and system margin settings
-            if (m_oRemoteDataAccess.GetMiscData(out miscDataContainer) == APIC.AOK)
+            if (m_oRemoteDataAccess.GetMiscData(out miscDataContainer) == APIC.Success)
             {
                 // Only the brand count decides whether the progress line is logged. Environment
                 // and margin data are saved regardless.
@@ -1200,13 +1200,13 @@ namespace ZALDETIA.ApplicationObject
             {
                 LogSyncMessage("Loading DealerCustomerPaymentTerms to sync");
                 //Local client level payment terms
-                if (m_oRemoteDataAccess.FillDealerCustomerPaymentTerms(out dealerCustomerPaymentTermCollection) != APIC.AOK)
+                if (m_oRemoteDataAccess.FillDealerCustomerPaymentTerms(out dealerCustomerPaymentTermCollection) != APIC.Success)
                 {
                     errorMessage = "Failed to get dealer customer payment terms from the remote database";
                     bReturn = false;
                 }
                 //Local client payment term relationships
-                else if (m_oRemoteDataAccess.FillDealerCustomerPaymentTermsList(out dealerCustomerPaymentTermRelationshipCollection) != APIC.AOK)
+                else if (m_oRemoteDataAccess.FillDealerCustomerPaymentTermsList(out dealerCustomerPaymentTermRelationshipCollection) != APIC.Success)
                 {
                     errorMessage = "Failed to get client/payment term relationship from the remote database";
                     bReturn = false;
@@ -1250,18 +1250,18 @@ namespace ZALDETIA.ApplicationObject
             TaxCodeBillingList billCollection = new TaxCodeBillingList();
 
             // Tax codes for billing, groups, schedules and the billing list all depend on the
-            // TaxCodes bit and use lastClientSync to limit the download.
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.TaxCodes) == LoginSynchronizationCategories.TaxCodes)
+            // TaxCode2 bit and use lastClientSync to limit the download.
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.TaxCode2) == LoginSynchronizationCategories.TaxCode2)
             {
                 LogSyncMessage("Loading TaxCodeForBilling to sync");
                 enmReturnCode = m_oRemoteDataAccess.FillTaxCodeForBilling(ref billCollection, lastClientSync);
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (billCollection != null && billCollection.Count > 0)
                 {
@@ -1294,18 +1294,18 @@ namespace ZALDETIA.ApplicationObject
             //place holder for user info
             TaxCodeGroupList taxCodeGroupCollection = new TaxCodeGroupList();
 
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.TaxCodes) == LoginSynchronizationCategories.TaxCodes)
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.TaxCode2) == LoginSynchronizationCategories.TaxCode2)
             {
                 LogSyncMessage("Loading TaxCodeGroups to sync");
                 enmReturnCode = m_oRemoteDataAccess.FillTaxCodeGroups(ref taxCodeGroupCollection, lastClientSync);
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (taxCodeGroupCollection != null && taxCodeGroupCollection.Count > 0)
                 {
@@ -1339,17 +1339,17 @@ namespace ZALDETIA.ApplicationObject
             //place holder for user info
             TaxCodeScheduleList taxCodeScheduleCollection = new TaxCodeScheduleList();
 
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.TaxCodes) == LoginSynchronizationCategories.TaxCodes)
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.TaxCode2) == LoginSynchronizationCategories.TaxCode2)
             {
                 LogSyncMessage("Loading TaxCodeSchedules to sync");
                 enmReturnCode = m_oRemoteDataAccess.FillTaxCodeSchedules(ref taxCodeScheduleCollection, lastClientSync);
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (taxCodeScheduleCollection != null && taxCodeScheduleCollection.Count > 0)
                 {
@@ -1390,11 +1390,11 @@ namespace ZALDETIA.ApplicationObject
             else
             {
                 shippingMethodCollection = new ShippingMethodList();
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (shippingMethodCollection != null && shippingMethodCollection.Count > 0)
                 {
@@ -1428,7 +1428,7 @@ namespace ZALDETIA.ApplicationObject
             //place holder for user info
             ShippingZoneList shippingZoneCollection = null;
 
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.ShippingZones) == LoginSynchronizationCategories.ShippingZones)
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.ShippingZone) == LoginSynchronizationCategories.ShippingZone)
             {
                 LogSyncMessage("Loading ShippingZonesClass to sync");
                 enmReturnCode = m_oRemoteDataAccess.FillShippingZonesClass(ref shippingZoneCollection);
@@ -1436,10 +1436,10 @@ namespace ZALDETIA.ApplicationObject
             else
             {
                 shippingZoneCollection = new ShippingZoneList();
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (shippingZoneCollection != null && shippingZoneCollection.Count > 0)
                 {
@@ -1471,17 +1471,17 @@ namespace ZALDETIA.ApplicationObject
             APIC enmReturnCode;
 
             CenterpointViewDBList centerpointViewCollection = null;
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.CenterpointViews) == LoginSynchronizationCategories.CenterpointViews)
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.CenterPointViews) == LoginSynchronizationCategories.CenterPointViews)
             {
                 LogSyncMessage("Loading CenterpointViews to sync");
                 enmReturnCode = m_oRemoteDataAccess.GetAllCenterpointViews(ref centerpointViewCollection);
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (centerpointViewCollection != null && centerpointViewCollection.Count > 0)
                 {
@@ -1519,11 +1519,11 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (segmentCollection != null && segmentCollection.Count > 0)
                 {
@@ -1566,10 +1566,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (segmentCollection != null && segmentCollection.Count > 0)
                 {
@@ -1617,11 +1617,11 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (orderTypeCollection != null && orderTypeCollection.Count > 0)
                 {
@@ -1661,17 +1661,17 @@ namespace ZALDETIA.ApplicationObject
             //place holder for user info
             PricingProfiles oPricingProfilesList = new PricingProfiles();
 
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.PricingProfiles) == LoginSynchronizationCategories.PricingProfiles)
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.PricingProfile) == LoginSynchronizationCategories.PricingProfile)
             {
                 LogSyncMessage("Loading PricingProfiles to sync");
                 enmReturnCode = m_oRemoteDataAccess.GetAllPricingProfiles(m_oSyncUser.UserID, out oPricingProfilesList);
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oPricingProfilesList != null && oPricingProfilesList.Count > 0)
                 {
@@ -1717,10 +1717,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oWorkflowGroups != null && oWorkflowGroups.Count > 0)
                 {
@@ -1769,10 +1769,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oUnavailableDates != null && oUnavailableDates.Count > 0)
                 {
@@ -1804,19 +1804,19 @@ namespace ZALDETIA.ApplicationObject
 
             GuidIntList workflowLicenses = new GuidIntList();
 
-            // Licenses share the LicensedApplications bit, so they turn on and off together with
+            // Licenses share their bit with the licensed applications, so they turn on and off together with
             // the licensed application list and the client-to-license links.
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.LicensedApplications) == LoginSynchronizationCategories.LicensedApplications)
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.Licenses) == LoginSynchronizationCategories.Licenses)
             {
                 LogSyncMessage("Loading Licenses to sync");
                 enmReturnCode = m_oRemoteDataAccess.GetLicenses(ref workflowLicenses);
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (workflowLicenses != null && workflowLicenses.Count > 0)
                 {
@@ -1847,17 +1847,17 @@ namespace ZALDETIA.ApplicationObject
 
             GuidIntList clientLicenses = new GuidIntList();
 
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.LicensedApplications) == LoginSynchronizationCategories.LicensedApplications)
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.Licenses) == LoginSynchronizationCategories.Licenses)
             {
                 LogSyncMessage("Loading ClientsToLicenses to sync");
                 enmReturnCode = m_oRemoteDataAccess.GetClientsToLicenses(m_oSyncUser.UserID, ref clientLicenses);
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (clientLicenses != null && clientLicenses.Count > 0)
                 {
@@ -1901,10 +1901,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oTouchTimes != null && oTouchTimes.Count > 0)
                 {
@@ -1956,10 +1956,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oTouchTimeComponents != null && oTouchTimeComponents.Count > 0)
                 {
@@ -2008,10 +2008,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oTouchTimeServices != null && oTouchTimeServices.Count > 0)
                 {
@@ -2056,10 +2056,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oTouchTimeProblems != null && oTouchTimeProblems.Count > 0)
                 {
@@ -2104,10 +2104,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oTTRelationships != null && oTTRelationships.Count > 0)
                 {
@@ -2154,10 +2154,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oTouchTimePricing != null && oTouchTimePricing.Count > 0)
                 {
@@ -2199,10 +2199,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (customLineCollection != null && customLineCollection.Count > 0)
                 {
@@ -2251,10 +2251,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oReasonCodeList != null && oReasonCodeList.Count > 0)
                 {
@@ -2297,10 +2297,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oResponsibilityCodeList != null && oResponsibilityCodeList.Count > 0)
                 {
@@ -2341,10 +2341,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oClientNoteTypeList != null && oClientNoteTypeList.Count > 0)
                 {
@@ -2394,10 +2394,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (customSetupChargeCollection != null && customSetupChargeCollection.Count > 0)
                 {
@@ -2446,10 +2446,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (quoteHeaderExpandableFieldCollection != null && quoteHeaderExpandableFieldCollection.Count > 0)
                 {
@@ -2486,7 +2486,7 @@ namespace ZALDETIA.ApplicationObject
 
             QuotePrintHeaderList quotePrintHeaderCollection = new QuotePrintHeaderList();
 
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.QuotePrintHeaders) == LoginSynchronizationCategories.QuotePrintHeaders)
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.UserQuotePrintHeaders) == LoginSynchronizationCategories.UserQuotePrintHeaders)
             {
                 DateTime dtCurrentLastUpdate = m_oLocalDataAccess.GetUserQuotePrintHeaderLastUpdate(m_oSyncUser.UserName);
                 DateTime dtRemoteLastUpdate = m_oRemoteDataAccess.GetUserQuotePrintHeaderLastUpdate();
@@ -2495,7 +2495,7 @@ namespace ZALDETIA.ApplicationObject
                 if (dtRemoteLastUpdate > dtCurrentLastUpdate)
                 {
                     LogSyncMessage("Loading UserQuotePrintHeaders to sync");
-                    if (m_oRemoteDataAccess.FillQuotePrintHeaders(ref quotePrintHeaderCollection) == APIC.AOK)
+                    if (m_oRemoteDataAccess.FillQuotePrintHeaders(ref quotePrintHeaderCollection) == APIC.Success)
                     {
                         if (quotePrintHeaderCollection != null && quotePrintHeaderCollection.Count > 0)
                         {
@@ -2543,10 +2543,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oGlobalSettings != null && oGlobalSettings.Count > 0)
                 {
@@ -2589,10 +2589,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (oInstallationCategoryList != null && oInstallationCategoryList.Count > 0)
                 {
@@ -2624,7 +2624,7 @@ namespace ZALDETIA.ApplicationObject
 
             string disclaimer;
             // Always runs. The disclaimer string is saved whatever its content, including empty.
-            if (m_oRemoteDataAccess.GetAttributeSignOffDisclaimer(out disclaimer) == APIC.AOK)
+            if (m_oRemoteDataAccess.GetAttributeSignOffDisclaimer(out disclaimer) == APIC.Success)
             {
                 LogSyncMessage("Syncing AttributeSignOffDisclaimer string");
                 if (!m_oLocalDataAccess.SaveAttributeSignOffDisclaimer(disclaimer, m_oSyncConnection))
@@ -2651,7 +2651,7 @@ namespace ZALDETIA.ApplicationObject
             bool result = false;
             DeferredConversionDataList list = new DeferredConversionDataList();
             // result is true when there is an error; it runs without a category check.
-            if (m_oRemoteDataAccess.GetDeferredConversionData(ref list) == APIC.AOK)
+            if (m_oRemoteDataAccess.GetDeferredConversionData(ref list) == APIC.Success)
             {
                 if (list != null && list.Count > 0)
                 {
@@ -2738,7 +2738,7 @@ namespace ZALDETIA.ApplicationObject
                 // Global discounts are requested with Guid.Empty as the client and limited to the
                 // given vendor.
                 LogSyncMessage("Loading Discounts to sync");
-                if (m_oRemoteDataAccess.FillDiscountsClass(ref oDCList, m_oSyncUser.UserID, m_oSyncUser.Password, Guid.Empty, vendor) != APIC.AOK)
+                if (m_oRemoteDataAccess.FillDiscountsClass(ref oDCList, m_oSyncUser.UserID, m_oSyncUser.Password, Guid.Empty, vendor) != APIC.Success)
                 {
                     result = true;
                     errorMessage = "Failed to get collection of discounts";
@@ -2776,7 +2776,7 @@ namespace ZALDETIA.ApplicationObject
                 LogSyncMessage("Loading UserDiscounts to sync");
                 // Client discounts, ship-address discounts and buckets come from one call. A
                 // failure of that call skips all three saves.
-                if (m_oRemoteDataAccess.FillUserDiscountsClass(ref udList, ref csAddrDiscList, ref bucketList, m_oSyncUser.UserID, m_oSyncUser.Password, Guid.Empty, vendor) != APIC.AOK)
+                if (m_oRemoteDataAccess.FillUserDiscountsClass(ref udList, ref csAddrDiscList, ref bucketList, m_oSyncUser.UserID, m_oSyncUser.Password, Guid.Empty, vendor) != APIC.Success)
                 {
                     result = true;
                     errorMessage = "Failed to get the clients to discounts collection, client ship address to discounts collection, and discount buckets collection";
@@ -2826,7 +2826,7 @@ namespace ZALDETIA.ApplicationObject
             if ((loginSynchronizationCategories & LoginSynchronizationCategories.PromotionsClientOverride) == LoginSynchronizationCategories.PromotionsClientOverride)
             {
                 LogSyncMessage("Loading PromotionsForClient to sync");
-                if (m_oRemoteDataAccess.FillPromotionsForClients(ref pList, clients, vendor) != APIC.AOK)
+                if (m_oRemoteDataAccess.FillPromotionsForClients(ref pList, clients, vendor) != APIC.Success)
                 {
                     result = true;
                     errorMessage = "Failed to get promotion clients from the remote database.";
@@ -2860,7 +2860,7 @@ namespace ZALDETIA.ApplicationObject
             if ((loginSynchronizationCategories & LoginSynchronizationCategories.PromotionsDistributorOverride) == LoginSynchronizationCategories.PromotionsDistributorOverride)
             {
                 LogSyncMessage("Loading PromotionDiscountOverridesForClients to sync");
-                if (m_oRemoteDataAccess.FillPromotionDiscountOverridesForClients(ref pList, clients, vendor) != APIC.AOK)
+                if (m_oRemoteDataAccess.FillPromotionDiscountOverridesForClients(ref pList, clients, vendor) != APIC.Success)
                 {
                     result = true;
                     errorMessage = "Failed to get promotion discount client overrides from the remote database.";
@@ -2901,10 +2901,10 @@ namespace ZALDETIA.ApplicationObject
                 }
                 else
                 {
-                    enmReturnCode = APIC.AOK;
+                    enmReturnCode = APIC.Success;
                 }
 
-                if (enmReturnCode == APIC.AOK)
+                if (enmReturnCode == APIC.Success)
                 {
                     if (oTwoStepCoList != null && oTwoStepCoList.Count > 0)
                     {
@@ -2949,10 +2949,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (payTermsCollection != null && payTermsCollection.Count > 0)
                 {
@@ -2985,7 +2985,7 @@ namespace ZALDETIA.ApplicationObject
             //place holder for user info
             GuidIntList billCollection = new GuidIntList();
 
-            if ((loginSynchronizationCategories & LoginSynchronizationCategories.TaxCodes) == LoginSynchronizationCategories.TaxCodes)
+            if ((loginSynchronizationCategories & LoginSynchronizationCategories.TaxCode2) == LoginSynchronizationCategories.TaxCode2)
             {
                 LogSyncMessage("Loading TaxCodeForBillingList to sync");
                 // Guid.Empty is passed for the client, so all relationships since lastClientSync
@@ -2994,10 +2994,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (billCollection != null && billCollection.Count > 0)
                 {
@@ -3037,11 +3037,11 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 // The XML is saved even when empty; only the log line depends on content.
                 if (!String.IsNullOrEmpty(sClientsPayTerms))
@@ -3084,11 +3084,11 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (salesRepCollection != null && salesRepCollection.Count > 0)
                 {
@@ -3130,11 +3130,11 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (!String.IsNullOrEmpty(sClientsSalesRep))
                 {
@@ -3165,7 +3165,7 @@ namespace ZALDETIA.ApplicationObject
             SalesTerritoryList salesTerCollection = new SalesTerritoryList();
             LogSyncMessage("Loading SalesTerritory to sync");
             // There is no category check: sales territories are requested on every call.
-            if (m_oRemoteDataAccess.GetSalesTerritoriesForUser(Guid.Empty, true, out salesTerCollection) == APIC.AOK)
+            if (m_oRemoteDataAccess.GetSalesTerritoriesForUser(Guid.Empty, true, out salesTerCollection) == APIC.Success)
             {
                 if (salesTerCollection != null && salesTerCollection.Count > 0)
                 {
@@ -3204,11 +3204,11 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (clientInstallerCollection != null && clientInstallerCollection.Count > 0)
                 {
@@ -3249,10 +3249,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (clientDisclaimerCollection != null && clientDisclaimerCollection.Count > 0)
                 {
@@ -3292,11 +3292,11 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (clientNoteCollection != null && clientNoteCollection.Count > 0)
                 {
@@ -3338,10 +3338,10 @@ namespace ZALDETIA.ApplicationObject
                 // With PriceBooks off, an empty association list is created. The price book list
                 // is already empty from its declaration.
                 association = new PriceBookClientAssociationList();
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (pricebookCollection != null && pricebookCollection.Count > 0)
                 {
@@ -3382,7 +3382,7 @@ namespace ZALDETIA.ApplicationObject
 
                 // clientIDs must not be null, because ToArray is called on it. Only templates for
                 // these clients, changed since lastClientSyncDate, are requested.
-                if (m_oRemoteDataAccess.FillTemplates(ref czTemplates, clientIDs.ToArray(), lastClientSyncDate) == APIC.AOK)
+                if (m_oRemoteDataAccess.FillTemplates(ref czTemplates, clientIDs.ToArray(), lastClientSyncDate) == APIC.Success)
                 {
                     sMessage = "Syncing Templates records";
                     if (oLogUtility != null)
@@ -3440,12 +3440,12 @@ namespace ZALDETIA.ApplicationObject
                 // The fill call is expected to allocate the list. When the category is off, an
                 // empty list is made here so the local save always receives an object.
                 filteringRuleCollection = new BrandVersionFilteringRuleList();
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
             // NotEnoughParameters from the server is treated like success, so the rules that were
             // returned, possibly none, are still saved.
-            if (enmReturnCode == APIC.AOK || enmReturnCode == APIC.NotEnoughParameters)
+            if (enmReturnCode == APIC.Success || enmReturnCode == APIC.NotEnoughParameters)
             {
                 if (filteringRuleCollection != null && filteringRuleCollection.Count > 0)
                 {
@@ -3484,10 +3484,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (promotionCollection != null && promotionCollection.Count > 0)
                 {
@@ -3527,10 +3527,10 @@ namespace ZALDETIA.ApplicationObject
             }
             else
             {
-                enmReturnCode = APIC.AOK;
+                enmReturnCode = APIC.Success;
             }
 
-            if (enmReturnCode == APIC.AOK)
+            if (enmReturnCode == APIC.Success)
             {
                 if (promotionCollection != null && promotionCollection.Count > 0)
                 {
@@ -3577,7 +3577,7 @@ namespace ZALDETIA.ApplicationObject
                 sMessage += " for vendor : " + vendor.BackendName;
             
             LogSyncMessage(sMessage);
-            if (m_oRemoteDataAccess.FillClientsClass(oCD, m_oSyncUser.UserID, m_oSyncUser.Password, Guid.Empty, vendor) == APIC.AOK)
+            if (m_oRemoteDataAccess.FillClientsClass(oCD, m_oSyncUser.UserID, m_oSyncUser.Password, Guid.Empty, vendor) == APIC.Success)
             {
                 if (oCD != null && oCD.Count > 0)
                     LogSyncMessage("Syncing Clients");
@@ -3654,7 +3654,7 @@ namespace ZALDETIA.ApplicationObject
 
             // No category check. The user's client ID list from the server replaces the local
             // user-to-client links.
-            if (m_oRemoteDataAccess.GetUsersToClients(out clientList, m_oSyncUser.UserID) == APIC.AOK)
+            if (m_oRemoteDataAccess.GetUsersToClients(out clientList, m_oSyncUser.UserID) == APIC.Success)
             {
                 if (clientList != null && clientList.Count > 0)
                     LogSyncMessage("Syncing UsersToClients");
@@ -3773,10 +3773,10 @@ namespace ZALDETIA.ApplicationObject
                 {
                     foreach (int pieceNumber in prefs[cfgID])
                     {
-                        // A piece whose translation call does not return AOK is skipped without a
+                        // A piece whose translation call does not return Success is skipped without a
                         // message. The caller then receives a map with that piece missing, not an
                         // error.
-                        if (m_oRemoteDataAccess.GetTranslatedPrefsGlobalChanges(cfgID, pieceNumber, true, out translatedPreference) == APIC.AOK)
+                        if (m_oRemoteDataAccess.GetTranslatedPrefsGlobalChanges(cfgID, pieceNumber, true, out translatedPreference) == APIC.Success)
                         {
                             Dictionary<int, string> piecesToPref;
                             if (configIDTranslatedPreferences.ContainsKey(cfgID))
@@ -3809,7 +3809,7 @@ namespace ZALDETIA.ApplicationObject
                         // configurator is seen for the first time. Later pieces go into the
                         // dictionary that is already stored.
                         Dictionary<int, string> piecesToPref = new Dictionary<int, string>();
-                        if (m_oRemoteDataAccess.GetTranslatedPrefsGlobalChanges(cfgID, pieceNumber, false, out translatedGlobalChange) == APIC.AOK)
+                        if (m_oRemoteDataAccess.GetTranslatedPrefsGlobalChanges(cfgID, pieceNumber, false, out translatedGlobalChange) == APIC.Success)
                         {
                             if (configIDTranslatedGlobalChanges.ContainsKey(cfgID))
                             {
@@ -3831,9 +3831,9 @@ namespace ZALDETIA.ApplicationObject
         {
             StringBuilder sbError = new StringBuilder();
             
-            // If ImageOverlayData is not requested, the method returns true and leaves
+            // If ProductTreeNodeOverlayImages is not requested, the method returns true and leaves
             // errorMessage untouched.
-            if ((categoriesToSynchronize & LoginSynchronizationCategories.ImageOverlayData) != LoginSynchronizationCategories.ImageOverlayData)
+            if ((categoriesToSynchronize & LoginSynchronizationCategories.ProductTreeNodeOverlayImages) != LoginSynchronizationCategories.ProductTreeNodeOverlayImages)
             {
                 return true; //check selected no work to do
             }
@@ -3859,7 +3859,7 @@ namespace ZALDETIA.ApplicationObject
             //call web method to get the data
             WeltaRia.WebCommon.ReturnCodes oReturnCode = m_oRemoteDataAccess.GetProductTreeNodeOverlayImages(out productTreeOverlayImageRuleEntities);
             //check return code
-            if (oReturnCode != WeltaRia.WebCommon.ReturnCodes.AOK)
+            if (oReturnCode != WeltaRia.WebCommon.ReturnCodes.Success)
             {
                 errorMessage.Append(string.Format("Error occurred while synchronizing data to ProductTreeOverlayImageRules table. Webservice returned error code: {0}.", oReturnCode));
                 return false;
@@ -3896,7 +3896,7 @@ namespace ZALDETIA.ApplicationObject
             //call web method to get the data
             WeltaRia.WebCommon.ReturnCodes oReturnCode = m_oRemoteDataAccess.GetProductTreeOverlayImageToFilePaths(out productTreeOverlayImageToFilePathEntities);
             //check return code
-            if (oReturnCode != WeltaRia.WebCommon.ReturnCodes.AOK)
+            if (oReturnCode != WeltaRia.WebCommon.ReturnCodes.Success)
             {
                 errorMessage.Append(string.Format("Error occurred while synchronizing data to ProductTreeOverlayImage table. Webservice returned error code: {0}.", oReturnCode));
                 return false;
@@ -3923,7 +3923,7 @@ namespace ZALDETIA.ApplicationObject
 
         public bool SyncABTests(LoginSynchronizationCategories categoriesToSynchronize, ref string errorMessage)
         {
-            if ((categoriesToSynchronize & LoginSynchronizationCategories.ABTestDefinitions) == LoginSynchronizationCategories.ABTestDefinitions)
+            if ((categoriesToSynchronize & LoginSynchronizationCategories.ABTests) == LoginSynchronizationCategories.ABTests)
             {
                 LogSyncMessage("Loading ABTests to sync");
 
@@ -3932,7 +3932,7 @@ namespace ZALDETIA.ApplicationObject
                 ReturnCodes oReturnCode = m_oRemoteDataAccess.GetAllABTests(out testDefinitions);
 
                 // Check for an error pulling down the AB test definitions.
-                if (oReturnCode != WeltaRia.WebCommon.ReturnCodes.AOK)
+                if (oReturnCode != WeltaRia.WebCommon.ReturnCodes.Success)
                 {
                     // errorMessage is appended to, not replaced, so a caller that reuses the
                     // string gets earlier text as well.
@@ -4000,7 +4000,7 @@ namespace ZALDETIA.ApplicationObject
                                                                                         );
 
             // Check for an error pulling down the TouchQuote presentations.
-            if (oReturnCode != WeltaRia.WebCommon.ReturnCodes.AOK)
+            if (oReturnCode != WeltaRia.WebCommon.ReturnCodes.Success)
             {
                 errorMessage += (string.Format("Error occurred while synchronizing TouchQuote presentations. Webservice returned error code: {0}.", oReturnCode));
                 return false;
@@ -4030,7 +4030,7 @@ namespace ZALDETIA.ApplicationObject
             oReturnCode = m_oRemoteDataAccess.GetTouchQuoteUIConfiguration(m_oSyncUser.UserID, m_oSyncUser.ClientDefaultID, out uiConfig );
                 
             // Check for an error pulling down the TouchQuote config.
-            if (oReturnCode != WeltaRia.WebCommon.ReturnCodes.AOK)
+            if (oReturnCode != WeltaRia.WebCommon.ReturnCodes.Success)
             {
                 errorMessage += (string.Format("Error occurred while synchronizing TouchQuote UI configuration. Webservice returned error code: {0}.", oReturnCode));
                 return false;
@@ -4058,7 +4058,7 @@ namespace ZALDETIA.ApplicationObject
             bool bErrorCondition = false;
             LeadTimeCodeList leadTimeCodes = null;
             LogSyncMessage("Loading LeadTimeCodes to sync");
-            if (m_oRemoteDataAccess.GetLeadTimeCodes(out leadTimeCodes) == APIC.AOK)
+            if (m_oRemoteDataAccess.GetLeadTimeCodes(out leadTimeCodes) == APIC.Success)
             {
                 try
                 {
@@ -4112,13 +4112,13 @@ namespace ZALDETIA.ApplicationObject
         {
             bool bErrorCondition = false;
 
-            // With TwoStepCompanyAccess off, this returns true without remote calls.
-            if ((categoriesToSynchronize & LoginSynchronizationCategories.TwoStepCompanyAccess) == LoginSynchronizationCategories.TwoStepCompanyAccess)
+            // With UserToTwoStepCompany off, this returns true without remote calls.
+            if ((categoriesToSynchronize & LoginSynchronizationCategories.UserToTwoStepCompany) == LoginSynchronizationCategories.UserToTwoStepCompany)
             {
                 UserToTwoStepCompanyList twoStepCompanyList = new UserToTwoStepCompanyList();
 
                 LogSyncMessage("Loading UserToTwoStepCompany to sync");
-                if (m_oRemoteDataAccess.GetUsersToTwoStepCompanies(m_oSyncUser.UserID, clientList, out twoStepCompanyList) == APIC.AOK)
+                if (m_oRemoteDataAccess.GetUsersToTwoStepCompanies(m_oSyncUser.UserID, clientList, out twoStepCompanyList) == APIC.Success)
                 {
                     if (twoStepCompanyList != null && twoStepCompanyList.Count > 0)
                     {

@@ -642,13 +642,13 @@ namespace ZALDETIA.ApplicationObject
 
             // An incompatible version ends the check as "no change". Other failures are only
             // logged, and the comparison goes on with whatever the out dictionary holds.
-            if (status == ReturnCodes.INCOMPATIBLE_VERSION)
+            if (status == ReturnCodes.IncompatibleVersion)
             {
                 WriteMessage("The GetCentralizedProductFilterRuleVersions web service call failed while checking " +
                     "for product filtering rule updates. It failed with ErrorCode: IncompatibleVersion");
                 return false;
             }
-            else if (status != ReturnCodes.SUCCESS)
+            else if (status != ReturnCodes.Success)
             {
                 WriteMessage(string.Format("The GetCentralizedProductFilterRuleVersions web service call failed while checking " +
                     "for product filtering rule updates. It failed with ErrorCode: {0}", status));

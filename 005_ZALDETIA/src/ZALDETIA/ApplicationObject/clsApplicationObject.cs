@@ -1201,10 +1201,10 @@ namespace ZALDETIA.ApplicationObject
 			}
 			else
 			{
-				oReturnCode = ReturnCodes.AOK;
+				oReturnCode = ReturnCodes.Success;
 			}
 
-			if (oReturnCode == ReturnCodes.AOK)
+			if (oReturnCode == ReturnCodes.Success)
 			{
 				if (!this.LocalDataAccess.AddClientDisclaimers(disclaimers, clientID))
 				{
@@ -1313,16 +1313,16 @@ namespace ZALDETIA.ApplicationObject
 
 				oReturnCode = this.RemoteDataAccess.GetLoginSynchronizationCategories(true, true, true, oData.Vendor, out LoginSyncCategories);
 
-				// Falling back to All sets the categories only. oReturnCode stays non-AOK, so
-				// every later step gated on oReturnCode == AOK is skipped in this run.
-				if (oReturnCode != ReturnCodes.AOK)
+				// Falling back to All sets the categories only. oReturnCode stays non-Success, so
+				// every later step gated on oReturnCode == Success is skipped in this run.
+				if (oReturnCode != ReturnCodes.Success)
 				{
 					LoginSyncCategories = LoginSynchronizationCategories.All;
 				}
 
 				// Favorites sync only for the base (non-vendor) sync. Any exception in this block
 				// is swallowed, so a favorites failure never fails the client sync.
-				if (oReturnCode == ReturnCodes.AOK && !ThreadFailed && oData.Vendor == null && LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncFavorites))
+				if (oReturnCode == ReturnCodes.Success && !ThreadFailed && oData.Vendor == null && LoginSyncCategories.HasFlag(LoginSynchronizationCategories.MyFavorites))
 				{
                     try
                     {
@@ -1340,7 +1340,7 @@ namespace ZALDETIA.ApplicationObject
 
 							oReturnCode = this.RemoteDataAccess.GetUserSyncFavorites(localFavorites, User.UserID, remoteFavoritesToSync);
 
-							if (oReturnCode == ReturnCodes.AOK && remoteFavoritesToSync.Count > 0)
+							if (oReturnCode == ReturnCodes.Success && remoteFavoritesToSync.Count > 0)
 							{
 								foreach (Favorite favorite in remoteFavoritesToSync)
 								{
@@ -1363,7 +1363,7 @@ namespace ZALDETIA.ApplicationObject
 								{
 									Favorite favorite = new Favorite();
 									oReturnCode = this.RemoteDataAccess.GetUserFavorite(localFavorite.FavoriteID, favorite, true);
-									if (oReturnCode == ReturnCodes.AOK)
+									if (oReturnCode == ReturnCodes.Success)
 									{
 										favorite.UserAction = FavoriteActions.Insert;
 										DataAccessToUse.SaveFavoriteFile(favorite);
@@ -1377,7 +1377,7 @@ namespace ZALDETIA.ApplicationObject
 							//Start from scratch 
 							Favorites remoteFavorites = new Favorites();
 							oReturnCode = this.RemoteDataAccess.GetAllUserFavorites(User.UserID, remoteFavorites, true);
-							if (oReturnCode == ReturnCodes.AOK && remoteFavorites.Count > 0)
+							if (oReturnCode == ReturnCodes.Success && remoteFavorites.Count > 0)
 							{
 								foreach (Favorite favorite in remoteFavorites)
 								{
@@ -1411,7 +1411,7 @@ namespace ZALDETIA.ApplicationObject
 					}
 
 					//clients to report get downloaded as a string list, we parse them back into GUIDs here
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed && oData.Vendor == null)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed && oData.Vendor == null)
 					{
 						if (null != tb)
 						{
@@ -1420,7 +1420,7 @@ namespace ZALDETIA.ApplicationObject
 						string ReportsList = String.Empty;
 						oReturnCode = this.RemoteDataAccess.DoGetClientsToReports(ref ReportsList, oData.clientID);
 
-						if (oReturnCode == ReturnCodes.AOK)
+						if (oReturnCode == ReturnCodes.Success)
 						{
 							if (!DataAccessToUse.AddClientToReports(ReportsList, oData.clientID))
 							{
@@ -1437,10 +1437,10 @@ namespace ZALDETIA.ApplicationObject
 					{
 						// Disclaimers are stored even when the category is off; with CheckServer
 						// false an empty list is stored. The result does not affect ThreadFailed.
-						SyncClientDisclaimers(oData.clientID, User.UserID, LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncClientDisclaimers));
+						SyncClientDisclaimers(oData.clientID, User.UserID, LoginSyncCategories.HasFlag(LoginSynchronizationCategories.ClientDisclaimers));
 					}
 					//get the related clients and the default client if needed
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed && oData.client == null)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed && oData.client == null)
 					{
 
 						if (null != tb)
@@ -1450,7 +1450,7 @@ namespace ZALDETIA.ApplicationObject
 
 						oReturnCode = this.RemoteDataAccess.FillClientsClass(LocalList, this.User.UserID, this.User.Password, oData.clientID, oData.Vendor);
 
-						if (oReturnCode == ReturnCodes.AOK)
+						if (oReturnCode == ReturnCodes.Success)
 						{
 							//we don't need to save the client's related client info so pull it out before storing it
 							foreach (Clients oClientRelation in LocalList)
@@ -1511,7 +1511,7 @@ namespace ZALDETIA.ApplicationObject
 					}
 
 					//get two step companies
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed && oData.Vendor == null)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed && oData.Vendor == null)
 					{
 						// do not show progress message when running in the background  
 						// after login synchronization takes place 
@@ -1526,16 +1526,16 @@ namespace ZALDETIA.ApplicationObject
 						{
 							TwoStepCompanyDataList TwoStepCompanies = new WeltaRia.WebCommon.TwoStepCompanyDataList();
 
-							if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncCompanies))
+							if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.TwoStepCompany))
 							{
 								oReturnCode = this.RemoteDataAccess.FillTwoStepCompanyClass(ref TwoStepCompanies, LocalList);
 							}
 							else
 							{
-								oReturnCode = ReturnCodes.AOK;
+								oReturnCode = ReturnCodes.Success;
 							}
 
-							if (oReturnCode == ReturnCodes.AOK)
+							if (oReturnCode == ReturnCodes.Success)
 							{
 								if (!DataAccessToUse.AddTwoStepCompanies(TwoStepCompanies, LocalList))
 								{
@@ -1552,7 +1552,7 @@ namespace ZALDETIA.ApplicationObject
 					}
 
 					//get companies-2 step users associations
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed)
 					{
 						// do not show progress message when running in the background  
 						// after login synchronization takes place 
@@ -1565,16 +1565,16 @@ namespace ZALDETIA.ApplicationObject
 						{
 							UserToTwoStepCompanyList UserToTwoStepCompanies = new UserToTwoStepCompanyList();
 
-							if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncUsersToCompanies))
+							if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.UserToTwoStepCompany))
 							{
 								oReturnCode = this.RemoteDataAccess.GetUsersToTwoStepCompanies(this.User.UserID, LocalList, out UserToTwoStepCompanies);
 							}
 							else
 							{
-								oReturnCode = ReturnCodes.AOK;
+								oReturnCode = ReturnCodes.Success;
 							}
 
-							if (oReturnCode == ReturnCodes.AOK)
+							if (oReturnCode == ReturnCodes.Success)
 							{
 								string TwoStepCompaniesSqlInsert = String.Empty;
 								if (!DataAccessToUse.AddUsersToTwoStepCompanies(this.User.UserID, UserToTwoStepCompanies, ref TwoStepCompaniesSqlInsert))
@@ -1592,7 +1592,7 @@ namespace ZALDETIA.ApplicationObject
 					}
 
 					//get discounts
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed)
 					{
 						// do not show progress message when running in the background  
 						// after login synchronization takes place 
@@ -1602,15 +1602,15 @@ namespace ZALDETIA.ApplicationObject
 						}
 
 						DiscountsList Discounts = new DiscountsList();
-						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncFullDiscounts))
+						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.Discounts))
 						{
 							oReturnCode = this.RemoteDataAccess.FillDiscountsClass(ref Discounts, this.User.UserID, this.User.Password, oData.clientID, oData.Vendor);
 						}
 						else
 						{
-							oReturnCode = ReturnCodes.AOK;
+							oReturnCode = ReturnCodes.Success;
 						}
-						if (oReturnCode == ReturnCodes.AOK)
+						if (oReturnCode == ReturnCodes.Success)
 						{
 							if (!DataAccessToUse.AddDiscounts(Discounts, false))
 							{
@@ -1625,13 +1625,13 @@ namespace ZALDETIA.ApplicationObject
 
 
 					//get user discounts
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed)
 					{
 						UserDiscountsList UserDiscounts = new UserDiscountsList();
 						ClientShipAddrDiscountsList ClientShipToAddressDiscounts = new ClientShipAddrDiscountsList(); 
 						DiscountBucketList UserDiscountBuckets = new DiscountBucketList();
 
-						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncFullDiscounts))
+						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.Discounts))
 						{
 							oReturnCode = this.RemoteDataAccess.FillUserDiscountsClass(ref UserDiscounts,
 								ref ClientShipToAddressDiscounts,
@@ -1643,9 +1643,9 @@ namespace ZALDETIA.ApplicationObject
 						}
 						else
 						{
-							oReturnCode = ReturnCodes.AOK;
+							oReturnCode = ReturnCodes.Success;
 						}
-						if (oReturnCode == ReturnCodes.AOK)
+						if (oReturnCode == ReturnCodes.Success)
 						{
 							if (!DataAccessToUse.AddClientDiscounts(UserDiscounts, LocalList))
 							{
@@ -1668,7 +1668,7 @@ namespace ZALDETIA.ApplicationObject
 
 
 					//tax codes for billings
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed && oData.Vendor == null)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed && oData.Vendor == null)
 					{
 						// do not show progress message when running in the background  
 						// after login synchronization takes place 
@@ -1678,15 +1678,15 @@ namespace ZALDETIA.ApplicationObject
 						}
 
 						GuidIntList TaxCodeList = new GuidIntList();
-						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncTaxCodes))
+						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.TaxCode2))
 						{
 							oReturnCode = this.RemoteDataAccess.FillTaxCodeForBillingList(ref TaxCodeList, oData.clientID, DateTime.MinValue);
 						}
 						else
 						{
-							oReturnCode = ReturnCodes.AOK;
+							oReturnCode = ReturnCodes.Success;
 						}
-						if (oReturnCode == ReturnCodes.AOK)
+						if (oReturnCode == ReturnCodes.Success)
 						{
 							if (!DataAccessToUse.AddTaxCodeForBillingList(TaxCodeList, oData.clientID))
 							{
@@ -1701,7 +1701,7 @@ namespace ZALDETIA.ApplicationObject
 
 
 					//payterms
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed && oData.Vendor == null)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed && oData.Vendor == null)
 					{
 						// do not show progress message when running in the background  
 						// after login synchronization takes place 
@@ -1711,15 +1711,15 @@ namespace ZALDETIA.ApplicationObject
 						}
 
 						PayTermsList PayTerms = new PayTermsList();
-						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncPayTerms))
+						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.PayTerms))
 						{
 							oReturnCode = this.RemoteDataAccess.FillPayTermsClass(ref PayTerms, LocalList);
 						}
 						else
 						{
-							oReturnCode = ReturnCodes.AOK;
+							oReturnCode = ReturnCodes.Success;
 						}
-						if (oReturnCode == ReturnCodes.AOK)
+						if (oReturnCode == ReturnCodes.Success)
 						{
 							if (!DataAccessToUse.AddPayTerms(PayTerms, false))
 							{
@@ -1734,18 +1734,18 @@ namespace ZALDETIA.ApplicationObject
 
 
 					//clients' payterms
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed && oData.Vendor == null)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed && oData.Vendor == null)
 					{
 						string ClientsPayTermsSqlInsert = String.Empty;
-						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncPayTerms))
+						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.PayTerms))
 						{
 							oReturnCode = this.RemoteDataAccess.FillClientsPayTermsClass(ref ClientsPayTermsSqlInsert, LocalList);
 						}
 						else
 						{
-							oReturnCode = ReturnCodes.AOK;
+							oReturnCode = ReturnCodes.Success;
 						}
-						if (oReturnCode == ReturnCodes.AOK)
+						if (oReturnCode == ReturnCodes.Success)
 						{
 							if (!DataAccessToUse.AddClientsPayTerms(ClientsPayTermsSqlInsert, oData.clientID))
 							{
@@ -1760,7 +1760,7 @@ namespace ZALDETIA.ApplicationObject
 
 
 					//sales reps
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed && oData.Vendor == null)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed && oData.Vendor == null)
 					{
 						// do not show progress message when running in the background  
 						// after login synchronization takes place 
@@ -1770,15 +1770,15 @@ namespace ZALDETIA.ApplicationObject
 						}
 
 						SalesRepList SalesReps = new SalesRepList();
-						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncSalesReps))
+						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SalesRep))
 						{
 							oReturnCode = this.RemoteDataAccess.FillSalesRepClass(ref SalesReps, LocalList);
 						}
 						else
 						{
-							oReturnCode = ReturnCodes.AOK;
+							oReturnCode = ReturnCodes.Success;
 						}
-						if (oReturnCode == ReturnCodes.AOK)
+						if (oReturnCode == ReturnCodes.Success)
 						{
 							if (!DataAccessToUse.AddSalesRep(SalesReps, false))
 							{
@@ -1795,18 +1795,18 @@ namespace ZALDETIA.ApplicationObject
 
 
 					//clients' sales reps
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed && oData.Vendor == null)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed && oData.Vendor == null)
 					{
 						string ClientsSalesRepsSqlInsert = String.Empty;
-						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncSalesReps))
+						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SalesRep))
 						{
 							oReturnCode = this.RemoteDataAccess.FillClientsSalesRepClass(ref ClientsSalesRepsSqlInsert, LocalList);
 						}
 						else
 						{
-							oReturnCode = ReturnCodes.AOK;
+							oReturnCode = ReturnCodes.Success;
 						}
-						if (oReturnCode == ReturnCodes.AOK)
+						if (oReturnCode == ReturnCodes.Success)
 						{
 							if (!DataAccessToUse.AddClientsSalesRep(ClientsSalesRepsSqlInsert, LocalList))
 							{
@@ -1821,7 +1821,7 @@ namespace ZALDETIA.ApplicationObject
 
 
 					//installers
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed && oData.Vendor == null)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed && oData.Vendor == null)
 					{
 						// do not show progress message when running in the background  
 						// after login synchronization takes place 
@@ -1831,15 +1831,15 @@ namespace ZALDETIA.ApplicationObject
 						}
 
 						ClientInstallersList ClientInstallers = new ClientInstallersList();
-						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncInstallers))
+						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.Installers))
 						{
 							oReturnCode = this.RemoteDataAccess.FillClientInstallersClass(LocalList, ref ClientInstallers);
 						}
 						else
 						{
-							oReturnCode = ReturnCodes.AOK;
+							oReturnCode = ReturnCodes.Success;
 						}
-						if (oReturnCode == ReturnCodes.AOK)
+						if (oReturnCode == ReturnCodes.Success)
 						{
 							if (!DataAccessToUse.AddClientInstallers(ClientInstallers, LocalList))
 							{
@@ -1854,7 +1854,7 @@ namespace ZALDETIA.ApplicationObject
 
 
 					//promotions
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed)
 					{
 						// do not show progress message when running in the background  
 						// after login synchronization takes place 
@@ -1864,15 +1864,15 @@ namespace ZALDETIA.ApplicationObject
 						}
 
 						PromotionClientList ClientPromotions = new PromotionClientList();
-						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncPromotionClients))
+						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.Promotions))
 						{
 							oReturnCode = this.RemoteDataAccess.FillPromotionsForClients(ref ClientPromotions, LocalList, oData.Vendor);
 						}
 						else
 						{
-							oReturnCode = ReturnCodes.AOK;
+							oReturnCode = ReturnCodes.Success;
 						}
-						if (oReturnCode == ReturnCodes.AOK)
+						if (oReturnCode == ReturnCodes.Success)
 						{
 							if (!DataAccessToUse.AddPromotionClients(ClientPromotions, LocalList))
 							{
@@ -1887,7 +1887,7 @@ namespace ZALDETIA.ApplicationObject
 
 
 					//promotion discount overrides
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed)
 					{
 						PromotionClientDiscountOverrideList ClientPromoOverrides = new PromotionClientDiscountOverrideList();
 						// This is the same flag test as HasFlag, written with a mask.
@@ -1897,9 +1897,9 @@ namespace ZALDETIA.ApplicationObject
 						}
 						else
 						{
-							oReturnCode = ReturnCodes.AOK;
+							oReturnCode = ReturnCodes.Success;
 						}
-						if (oReturnCode == ReturnCodes.AOK)
+						if (oReturnCode == ReturnCodes.Success)
 						{
 							if (!DataAccessToUse.AddPromotionClientDiscountOverrides(ClientPromoOverrides, LocalList))
 							{
@@ -1914,7 +1914,7 @@ namespace ZALDETIA.ApplicationObject
 
 
 					//client notes
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed && oData.Vendor == null)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed && oData.Vendor == null)
 					{
 						// do not show progress message when running in the background  
 						// after login synchronization takes place 
@@ -1924,15 +1924,15 @@ namespace ZALDETIA.ApplicationObject
 						}
 
 						ClientNoteList ClientNotes = new ClientNoteList();
-						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncClientNotes))
+						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.ClientNotes))
 						{
 							oReturnCode = this.RemoteDataAccess.FillClientNotes(ref ClientNotes, this.User.UserID, oData.clientID);
 						}
 						else
 						{
-							oReturnCode = ReturnCodes.AOK;
+							oReturnCode = ReturnCodes.Success;
 						}
-						if (oReturnCode == ReturnCodes.AOK)
+						if (oReturnCode == ReturnCodes.Success)
 						{
 							if (!DataAccessToUse.AddClientNotes(ClientNotes, oData.clientID))
 							{
@@ -1947,7 +1947,7 @@ namespace ZALDETIA.ApplicationObject
 					
 					
 					//price books
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed && oData.Vendor == null)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed && oData.Vendor == null)
 					{
 						// do not show progress message when running in the background  
 						// after login synchronization takes place 
@@ -1958,7 +1958,7 @@ namespace ZALDETIA.ApplicationObject
 						clsPriceBookList PriceBooks = new clsPriceBookList();
 						PriceBookClientAssociationList PriceBookClients = null;
 
-						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncPriceBooks))
+						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.PriceBooks))
 						{
 							// PriceBookClients is filled by the remote call. When the category is
 							// off it is given an empty list, so AddPriceBooks never gets null.
@@ -1967,10 +1967,10 @@ namespace ZALDETIA.ApplicationObject
 						else
 						{
 							PriceBookClients = new PriceBookClientAssociationList();
-							oReturnCode = ReturnCodes.AOK;
+							oReturnCode = ReturnCodes.Success;
 						}
 
-						if (oReturnCode == ReturnCodes.AOK)
+						if (oReturnCode == ReturnCodes.Success)
 						{
 
 							if (!DataAccessToUse.AddPriceBooks(PriceBooks, PriceBookClients, oData.clientID))
@@ -1986,7 +1986,7 @@ namespace ZALDETIA.ApplicationObject
 
 
                     //brand version filtering rules
-                    if (oReturnCode == ReturnCodes.AOK && !ThreadFailed && oData.Vendor == null)
+                    if (oReturnCode == ReturnCodes.Success && !ThreadFailed && oData.Vendor == null)
                     {
                         // do not show progress message when running in the background  
                         // after login synchronization takes place 
@@ -1996,19 +1996,19 @@ namespace ZALDETIA.ApplicationObject
                         }
                         BrandVersionFilteringRuleList BrandVersionFilteringRules = null;
 
-                        if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncRuleFilteringBrandCatalogVersions))
+                        if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.BrandVersionFilterRule))
                         {
                             oReturnCode = this.RemoteDataAccess.FillBrandVersionFilteringRules(LocalList, ref BrandVersionFilteringRules);
                         }
                         else
                         {
                             BrandVersionFilteringRules = new BrandVersionFilteringRuleList();
-                            oReturnCode = ReturnCodes.AOK;
+                            oReturnCode = ReturnCodes.Success;
                         }
 
                         // Filtering rules switched off on the order site are treated as success,
                         // so the local rules are still written from whatever list came back.
-                        if (oReturnCode == ReturnCodes.AOK || oReturnCode == ReturnCodes.BRAND_FILTERING_RULES_DISABLED_ON_ORDER_SITE)
+                        if (oReturnCode == ReturnCodes.Success || oReturnCode == ReturnCodes.BRAND_FILTERING_RULES_DISABLED_ON_ORDER_SITE)
                         {
                             if (!DataAccessToUse.AddBrandVersionFilteringRules(BrandVersionFilteringRules, LocalList))
                             {
@@ -2023,7 +2023,7 @@ namespace ZALDETIA.ApplicationObject
 
 
 					//Installation charges 
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed)
 					{
 						// do not show progress message when running in the background  
 						// after login synchronization takes place 
@@ -2036,7 +2036,7 @@ namespace ZALDETIA.ApplicationObject
 						// clientIDs stays empty when the category is off, and that empty list is
 						// passed to AddInstallationCategories.
 						List<System.Guid> clientIDs = new List<Guid>();
-						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncInstallCats))
+						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.InstallationCategories))
 						{
 							for(int i = 0; i < LocalList.Count; i++)
 							{
@@ -2047,10 +2047,10 @@ namespace ZALDETIA.ApplicationObject
 						else
 						{
 							InstallationCategories = new InstallationCategoryList();
-							oReturnCode = ReturnCodes.AOK;
+							oReturnCode = ReturnCodes.Success;
 						}
 
-						if (oReturnCode == ReturnCodes.AOK)
+						if (oReturnCode == ReturnCodes.Success)
 						{
 							if (!DataAccessToUse.AddInstallationCategories(InstallationCategories, clientIDs))
 							{
@@ -2065,7 +2065,7 @@ namespace ZALDETIA.ApplicationObject
 
 
 					//templates
-					if (oReturnCode == ReturnCodes.AOK && !ThreadFailed && oData.Vendor == null)
+					if (oReturnCode == ReturnCodes.Success && !ThreadFailed && oData.Vendor == null)
 					{
 						// do not show progress message when running in the background  
 						// after login synchronization takes place 
@@ -2076,7 +2076,7 @@ namespace ZALDETIA.ApplicationObject
 
 						clsTemplateList Templates = new clsTemplateList();
 
-						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.SyncTemplates))
+						if (LoginSyncCategories.HasFlag(LoginSynchronizationCategories.Templates))
 						{
                             // LastSync limits the templates to those changed since the last sync
                             // of this client set. It is MinValue when the clients step did not
@@ -2085,9 +2085,9 @@ namespace ZALDETIA.ApplicationObject
 						}
 						else
 						{
-							oReturnCode = ReturnCodes.AOK;
+							oReturnCode = ReturnCodes.Success;
 						}
-						if (oReturnCode == ReturnCodes.AOK)
+						if (oReturnCode == ReturnCodes.Success)
 						{
 							if (!DataAccessToUse.AddTemplates(Templates))
 							{

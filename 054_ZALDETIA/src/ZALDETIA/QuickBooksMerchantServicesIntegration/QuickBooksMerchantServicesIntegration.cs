@@ -46,7 +46,7 @@ namespace ZALDETIA.QuickBooksMerchantServicesIntegration
             }
             // sErrorMessage is assigned only on failure and is left as the caller passed it on
             // success.
-            if (g_eReturnCode != ReturnCodes.eSuccess)
+            if (g_eReturnCode != ReturnCodes.Success)
             {
                 sErrorMessage = "Cannot complete " + AppObject.AppConfig.CashDepositsDisplayNameSingular + " \"" + oPayment.Description + "\".\n";
                 sErrorMessage += g_sErrorMessage;
@@ -72,7 +72,7 @@ namespace ZALDETIA.QuickBooksMerchantServicesIntegration
             {
                 ProcessCreditCardVoidThread(oParameters);
             }
-            if (g_eReturnCode != ReturnCodes.eSuccess)
+            if (g_eReturnCode != ReturnCodes.Success)
             {
                 sErrorMessage = "Cannot complete void of " + AppObject.AppConfig.CashDepositsDisplayNameSingular + " \"" + oPayment.Description + "\".\n";
                 sErrorMessage += g_sErrorMessage;
@@ -91,7 +91,7 @@ namespace ZALDETIA.QuickBooksMerchantServicesIntegration
             {
                 ProcessCreditCardRefundThread(parameters);
             }
-            if (g_eReturnCode != ReturnCodes.eSuccess)
+            if (g_eReturnCode != ReturnCodes.Success)
             {
                 errorMessage = "Cannot complete refund of " + appObject.AppConfig.CashDepositsDisplayNameSingular + " \"" + payment.Description + "\"." + Environment.NewLine + g_sErrorMessage;
             }
@@ -287,7 +287,7 @@ namespace ZALDETIA.QuickBooksMerchantServicesIntegration
                     // Actions based on error code
                     switch (g_eReturnCode)
                     {
-                        case ReturnCodes.eSuccess:
+                        case ReturnCodes.Success:
                         {
                             oPayment.PaymentTransactionID = oTransaction.ResponseTransactionId;
                             // Stored as returned. The AVS nodes are stripped only on the refund
@@ -418,7 +418,7 @@ namespace ZALDETIA.QuickBooksMerchantServicesIntegration
                     // Actions based on error code
                     switch (g_eReturnCode)
                     {
-                        case ReturnCodes.eSuccess:
+                        case ReturnCodes.Success:
                         {
                             bTransactionComplete = true;
                             // On the refund path the payment now records the refund transaction,
@@ -528,7 +528,7 @@ namespace ZALDETIA.QuickBooksMerchantServicesIntegration
                     // Actions based on error code
                     switch (g_eReturnCode)
                     {
-                        case ReturnCodes.eSuccess:
+                        case ReturnCodes.Success:
                         {
                             bTransactionComplete = true;
                             FillPaymentFromSuccessfulRefundTransaction(transaction, payment);
@@ -674,7 +674,7 @@ namespace ZALDETIA.QuickBooksMerchantServicesIntegration
             {
                 case 0:
                 {
-                    oReturn = ReturnCodes.eSuccess;
+                    oReturn = ReturnCodes.Success;
                     break;
                 }
                 case 10404:

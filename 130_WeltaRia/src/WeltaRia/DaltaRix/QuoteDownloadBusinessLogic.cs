@@ -321,7 +321,7 @@ namespace WeltaRia.DaltaRix
             {
                 case ReturnCodes.Canceled:
                     break;
-                case ReturnCodes.SUCCESS:
+                case ReturnCodes.Success:
                     if (progressCallback != null && progressCallback.Canceled)
                     {
                         return false;
@@ -443,7 +443,7 @@ namespace WeltaRia.DaltaRix
                 }
                 //Since this method is now being used to return new drawings as well as updates to existing QDs
                 // we must be sure to load the new Drawing objects into the quote
-                if (returnCode == ReturnCodes.SUCCESS && string.IsNullOrEmpty(strDrawingHashCodes) == false)
+                if (returnCode == ReturnCodes.Success && string.IsNullOrEmpty(strDrawingHashCodes) == false)
                 {
                     m_oLocalDataAccess.LoadDrawings(quote);
                 }
@@ -465,7 +465,7 @@ namespace WeltaRia.DaltaRix
                 ReturnCodes retCode = m_oRemoteDataAccess.GetUser(ref user);
                 switch (retCode)
                 {
-                    case ReturnCodes.SUCCESS:
+                    case ReturnCodes.Success:
                         //Save user to local database
                         m_oLocalDataAccess.AddUser(user);
                         break;

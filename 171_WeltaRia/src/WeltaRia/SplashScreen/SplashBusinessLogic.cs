@@ -380,7 +380,7 @@ namespace WeltaRia.SplashScreen
                             t_eLS = LoginState.Success;
                         }
                         break;
-                    case LoginStatus.InvalidLogin:
+                    case LoginStatus.BadUserNameOrPassword:
                         t_eLS = LoginState.FailInvalidLogin;
                         break;
                     case LoginStatus.UsernameAvailable:
@@ -589,7 +589,7 @@ namespace WeltaRia.SplashScreen
 
                     switch (returnValue)
                     {
-                        case LoginStatus.InvalidLogin:
+                        case LoginStatus.BadUserNameOrPassword:
                             t_eLS = LoginState.FailInvalidLogin;
                             break;
                         case LoginStatus.UsernameAvailable:
@@ -629,7 +629,7 @@ namespace WeltaRia.SplashScreen
                         // The server time stamp is stored locally only after a successful sync,
                         // and only when the server returns it.
                         DateTime serverTimeStamp = DateTime.MinValue;
-                        if (this.m_RDA.GetServerTimeStamp(ref serverTimeStamp) == ReturnCodes.Successful)
+                        if (this.m_RDA.GetServerTimeStamp(ref serverTimeStamp) == ReturnCodes.Success)
                             this.m_LDA.SaveServerTimeStamp(serverTimeStamp);
                     }
 

@@ -785,7 +785,7 @@ namespace WeltaRia.SplashScreen {
                     {
                         // The value starts as an error code so that any path that never calls the
                         // server counts as a failure.
-                        ReturnCodes eRetVal = ReturnCodes.RemoteServerError;
+                        ReturnCodes eRetVal = ReturnCodes.ServerError;
                         if(m_RDA != null)
                         {
                             ZALDETIAThreadBox2 threadDlg = new ZALDETIAThreadBox2(SplashResources.Strings.CheckingServerConn, SplashResources.Strings.ServerConnection);
@@ -800,7 +800,7 @@ namespace WeltaRia.SplashScreen {
                                 if(eRetVal == ReturnCodes.Success) //Test for success
                                     MessageBox.Show(SplashResources.Strings.YourPasswordHasSuccessfullyBeenResetPleaseCheckYourEmailForTheNewPassword,
                                                     SplashResources.Strings.ResetPassword);
-                                else if((eRetVal == ReturnCodes.InvalidUser) || //Invalid user
+                                else if((eRetVal == ReturnCodes.UserNotFound) || //Invalid user
                                         (eRetVal == ReturnCodes.EmailNotFound))//Invalid email
                                 {
                                     MessageBox.Show(SplashResources.Strings.TheUserNameOrEmailAddressWasInvalid,

@@ -28,8 +28,5 @@ namespace ZALDETIA.Authenticate
 		NoSessionBasedLogin = 13,
 		NoDatabase, UsernameAvailable, AccountLocked, Duplicate, RegisterSendEmail, FailActivateUser,
 		FailPasswordCreation, FailPreLoginCriteria, Disjoint,
-		InvalidLogin = BadUserNameOrPassword,
-		// Names the main program uses for the states above (same values).
-		Successful = Success, MultipleSessionsNotAllowed = AlreadyLoggedIn,
 	}
 }

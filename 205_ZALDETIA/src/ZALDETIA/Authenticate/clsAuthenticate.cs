@@ -53,10 +53,7 @@ namespace ZALDETIA.Authenticate
 		    AddUpdateDeferredConversionDataFailed = (int)1 << 14,
 		    NoClientsForUsersException        = (int)1 << 15,
 		    UnknownException                  = (int)1 << 16,
-		    UserDeclinedEULA                  = (int)1 << 17,
-		    // Names the main program uses for the codes above (same values).
-		    SyncInternalUsersExceptionOccurredOnLogin = AuthenticationFailed,
-		    EULAWasNotAccepted                = UserDeclinedEULA
+		    UserDeclinedEULA                  = (int)1 << 17
 	    }
 	    #endregion
         #region Private Members
@@ -149,9 +146,9 @@ namespace ZALDETIA.Authenticate
 	                userin.LocalMode = false;
 					status = LoginStatus.Success;
 	            }
-				else if(webStatus == ReturnCodes.Communications  || webStatus == ReturnCodes.SystemError)
+				else if(webStatus == ReturnCodes.NetworkProblems  || webStatus == ReturnCodes.SystemError)
 	            {
-                    if(webStatus == ReturnCodes.Communications)
+                    if(webStatus == ReturnCodes.NetworkProblems)
 		                Progress.SetText(progress, AuthenticateResources.Strings.FailedRemoteLoginNetworkProblems);
 		            else
 		                Progress.SetText(progress, AuthenticateResources.Strings.FailedRemoteLoginSystemError);
@@ -174,7 +171,7 @@ namespace ZALDETIA.Authenticate
 	                        break;
                     }
 	            }
-                else if(webStatus == ReturnCodes.WarnUserPasswordNearExpiration)
+                else if(webStatus == ReturnCodes.SuccessButPasswordAboutToExpire)
 	            {
 	                Progress.SetText(progress, AuthenticateResources.Strings.AuthenticationSuccessPasswordAboutToExpire);
 	                if(oDA != null)
@@ -770,12 +767,12 @@ namespace ZALDETIA.Authenticate
                         }
                     }
                 }
-                if((FullCategoriesToSynchronize & LoginSynchronizationCategories.LicenseIDs) != 0)
+                if((FullCategoriesToSynchronize & LoginSynchronizationCategories.Licenses) != 0)
                 {
                     LogUserSyncMessage("Loading Licenses to sync");
                     oLicensedApplicationsData = oRDASQL.GetLicensedApplications();
                 }
-                // The save runs on the initial empty list when the LicenseIDs category is off,
+                // The save runs on the initial empty list when the Licenses category is off,
                 // which the count check then skips.
                 if (oLicensedApplicationsData != null && oLicensedApplicationsData.Count > 0)
                 {
@@ -789,7 +786,7 @@ namespace ZALDETIA.Authenticate
                 }
 
                 ShippingBranchList oShippingBranches = new ShippingBranchList();
-                if((FullCategoriesToSynchronize & LoginSynchronizationCategories.ShippingBranches) != 0)
+                if((FullCategoriesToSynchronize & LoginSynchronizationCategories.ShippingBranch) != 0)
                 {
                     LogUserSyncMessage("Syncing ShippingBranches records");
                     oShippingBranches = oRDASQL.GetShippingBranches();
@@ -1215,7 +1212,7 @@ namespace ZALDETIA.Authenticate
 
             switch (syncTable.TableType)
             {
-                case LocalSynchronizationTableType.LeadTime:
+                case LocalSynchronizationTableType.LeadTimeCodes:
                     validationResult = this.m_oAppObject.AppConfig.GenerateLeadTimesLocally;
                     break;
                 case LocalSynchronizationTableType.Unknown:
@@ -1256,7 +1253,7 @@ namespace ZALDETIA.Authenticate
                         {
                             switch (syncTable.TableType)
                             {
-                                case LocalSynchronizationTableType.LeadTime:
+                                case LocalSynchronizationTableType.LeadTimeCodes:
 
                                     if (!oLocalSynchronizationBusinessLogic.SyncLeadTimeCodes(syncTable, ref m_sErrorMessage))
                                     {
@@ -2131,14 +2128,14 @@ namespace ZALDETIA.Authenticate
                 }
                 LogUserSyncMessage(m_sErrorMessage);
             }
-            if ((categoriesToSynchronize & LoginSynchronizationCategories.Favorites) != 0)
+            if ((categoriesToSynchronize & LoginSynchronizationCategories.MyFavorites) != 0)
             {
 				// When background sync is allowed and supported, favorites are only queued for the
 				// background thread here, and IsFavoriteLocalDataUpToDate is left unchanged.
 				if(allowBackgroundSync && LocalSyncThreadOptions != null && LocalSyncThreadOptions.BackgroundSyncSupported)
 				{
 					LogUserSyncMessageForBackground("Favorites");
-					LocalSyncThreadOptions.AddSynchronizationCategory(LoginSynchronizationCategories.Favorites);
+					LocalSyncThreadOptions.AddSynchronizationCategory(LoginSynchronizationCategories.MyFavorites);
 				}
 				else if (!localSynchronizationBusinessLogic.SyncMyFavorites(ref m_sErrorMessage, categoriesToSynchronize, null))
                 {
@@ -2157,12 +2154,12 @@ namespace ZALDETIA.Authenticate
                 }
             }
 
-            if ((categoriesToSynchronize & LoginSynchronizationCategories.QuoteTemplates) != 0)
+            if ((categoriesToSynchronize & LoginSynchronizationCategories.Templates) != 0)
             {
                 if (allowBackgroundSync && LocalSyncThreadOptions != null && LocalSyncThreadOptions.BackgroundSyncSupported)
                 {
 					LogUserSyncMessageForBackground("Templates");
-                    LocalSyncThreadOptions.AddSynchronizationCategory(LoginSynchronizationCategories.QuoteTemplates);
+                    LocalSyncThreadOptions.AddSynchronizationCategory(LoginSynchronizationCategories.Templates);
                 }
                 else
                 {

@@ -69,7 +69,7 @@ namespace WeltaRia.WebCommon
 
         public string LoadDimensionAnswerDisplayName(BrandedParadigmPlusDatabaseInfoType type, Guid answerID)
         {
-            string table = type == BrandedParadigmPlusDatabaseInfoType.WindowSetDimensionOptions ? "WindowSetDimensionAnswers" : "WindowDimensionAnswers";
+            string table = type == BrandedParadigmPlusDatabaseInfoType.WindowSetDimensionDisplayName ? "WindowSetDimensionAnswers" : "WindowDimensionAnswers";
             return Lookup("SELECT DisplayName FROM " + table + " WHERE AnswerID = @ID", answerID);
         }
 
@@ -89,10 +89,10 @@ namespace WeltaRia.WebCommon
             string questions, groups, answers;
             switch (type)
             {
-                case BrandedParadigmPlusDatabaseInfoType.GrilleApplication: questions = "GrilleAppQuestion"; groups = null; answers = "GrilleAppAnswer"; break;
-                case BrandedParadigmPlusDatabaseInfoType.WindowGroupingQuestionsAnddAnswers: questions = "WrappingQuestions"; groups = "WrappingQuestionGroups"; answers = "WrappingAnswers"; break;
-                case BrandedParadigmPlusDatabaseInfoType.WindowDimension: questions = "WindowDimensions"; groups = null; answers = "WindowDimensionAnswers"; break;
-                case BrandedParadigmPlusDatabaseInfoType.WindowSetDimension: questions = "WindowSetDimensions"; groups = null; answers = "WindowSetDimensionAnswers"; break;
+                case BrandedParadigmPlusDatabaseInfoType.GrilleAppQnA: questions = "GrilleAppQuestion"; groups = null; answers = "GrilleAppAnswer"; break;
+                case BrandedParadigmPlusDatabaseInfoType.WrappingQnA: questions = "WrappingQuestions"; groups = "WrappingQuestionGroups"; answers = "WrappingAnswers"; break;
+                case BrandedParadigmPlusDatabaseInfoType.WindowDimensionBackendNames: questions = "WindowDimensions"; groups = null; answers = "WindowDimensionAnswers"; break;
+                case BrandedParadigmPlusDatabaseInfoType.WindowSetDimensionBackendNames: questions = "WindowSetDimensions"; groups = null; answers = "WindowSetDimensionAnswers"; break;
                 default: questions = "Questions"; groups = "QuestionGroups"; answers = "Answers"; break;
             }
             string key = questions.EndsWith("Dimensions") ? "DimensionID" : "QuestionID";
