@@ -251,11 +251,10 @@ namespace ZALDETIA.PartsConfigurator.UI
             {
                 m_Results = m_DA.ExtendedSearch(options);
 
-                // Oversized results are still displayed after the warning. The count is passed as
-                // the format argument of the message.
+                // Oversized results are still displayed after the warning.
                 if (m_Results.Count > 100000)
                 {
-                    MessageBox.Show(string.Format(Strings.TooManySearchWordsForFullTextSearch, m_Results.Count), Text);
+                    MessageBox.Show(Strings.TooManySearchWordsForFullTextSearch, Text);
                 }
                 DisplayNewResults();
 

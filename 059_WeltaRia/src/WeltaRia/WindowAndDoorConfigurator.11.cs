@@ -192,7 +192,7 @@ namespace WeltaRia
 							}
 							else
 							{
-								ErrorMessage = string.Format(Strings.UnableToConvertThisUnitThereIsNoMatchingUnitInTheSelectedSeries, iNewWSID);
+								ErrorMessage = string.Format(Strings.UnableToConvertThisUnitTargetWindowset0DoesNotExist, iNewWSID);
 								sResultBool = "Unsuccessful";
 								returnValue = false;
 								bIncompleteError = true;
