@@ -504,7 +504,7 @@ namespace WeltaRia
 				// subunit type, even with no parent set.
 				if (m_ParentWindow != null)
 					return true;
-				else if (m_iSubUnitType != SubUnitTypes.Normal)
+				else if (m_iSubUnitType != SubUnitTypes.NotSpecified)
 					return true;
 				return false;
 			}

@@ -37,7 +37,7 @@ namespace WeltaRia
                 writer.WriteAttributeString("shape", iVal.ToString());
 
                 SubUnitTypes iType = m_OriginalTemplates.SubUnitType;
-                if(iType != SubUnitTypes.None) 
+                if(iType != SubUnitTypes.NotSpecified) 
                 {
                     iVal = (int) iType;
                     writer.WriteAttributeString("subunittype", iVal.ToString());
@@ -113,7 +113,7 @@ namespace WeltaRia
                 }
                 myXmlTextWriter.WriteEndElement();
             }
-            if (m_iSubUnitType != SubUnitTypes.None)
+            if (m_iSubUnitType != SubUnitTypes.NotSpecified)
             {
                 myXmlTextWriter.WriteStartElement("subunittype");
                 myXmlTextWriter.WriteAttributeString("Value", ((int)m_iSubUnitType).ToString());

@@ -367,7 +367,7 @@ namespace WeltaRia
             else
             {
                 if (!bEDIImport)
-                    m_iSubUnitType = SubUnitTypes.None;
+                    m_iSubUnitType = SubUnitTypes.NotSpecified;
             }
 
             xAttrNode = windownode.SelectSingleNode("baseproducttype");

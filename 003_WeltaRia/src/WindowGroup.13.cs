@@ -853,7 +853,7 @@ namespace WeltaRia
 			string SubunitDescriptorPrefix = ParentDescriptorPrefix;
 			// No name is added when the window is the only sub-unit of its type, has no sub-unit
 			// type, or is shown separately. Such windows inherit the parent's prefix unchanged.
-			if (!SingleSubunit && window.SubUnitType != SubUnitTypes.None && !window.SubUnitShownSeparate)
+			if (!SingleSubunit && window.SubUnitType != SubUnitTypes.NotSpecified && !window.SubUnitShownSeparate)
 			{
 				SubunitDescriptorPrefix = ParentDescriptorPrefix + window.SubUnitName + " ";
 			}

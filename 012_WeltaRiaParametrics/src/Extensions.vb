@@ -8,14 +8,14 @@ Module Extensions
         Dim pi As ParametricItem = params.Item(name)
         If pi IsNot Nothing Then
             Select Case pi.ItemType
-                Case ParametricItemType.Color
+                Case ParametricItemType.StringFloat
                     Return pi.f
-                Case ParametricItemType.String
+                Case ParametricItemType.StringString
                     Return pi.sB
             End Select
         End If
-        ' Reached when the parameter is missing and also when its type is neither Color nor
-        ' String.
+        ' Reached when the parameter is missing and also when its type is neither StringFloat nor
+        ' StringString.
         Return defaultVal
     End Function
 

@@ -655,7 +655,7 @@ Public Class MultiPanelDoor
             g.oPC.ClearPrimes()
             g.GlassSegments.Clear()
             g.DOSegments.Clear()
-            g.GlassShape = WindowTypes.Rectangular
+            g.GlassShape = WindowTypes.Rectangle
 
             ' Each panel starts at the previous panel's right edge plus its own position
             ' offset, so a negative offset overlaps panels. With ftp.StartX 41, widths of 30

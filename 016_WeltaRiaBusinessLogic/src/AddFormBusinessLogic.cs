@@ -254,8 +254,8 @@ namespace WeltaRia.BusinessLogic
             }
             else if (userSelection == WideType.OneWide)
             {
-                windowSet.StackingType = StackingTypes.One_Wide; //Mull-up
-                return StackingTypes.One_Wide;
+                windowSet.StackingType = StackingTypes.OneWide; //Mull-up
+                return StackingTypes.OneWide;
             }
 
             return StackingTypes.NotSet;
@@ -489,7 +489,7 @@ namespace WeltaRia.BusinessLogic
                     return PerformQuickCodeResult.InvalidQuickCode;
                 }
             }
-            else if (qcType == QuickCodeTypes.Standard)
+            else if (qcType == QuickCodeTypes.WindowsetXML)
             {
                 int intWindowsetWSID = c.WSID;
                 string XML = qcDataAccess.GetQuickCodeXML(c);

@@ -691,7 +691,7 @@ namespace WeltaRia.BusinessLogic
                             if (string.IsNullOrEmpty(globalChange.GroupBackendName) || globalChange.GroupBackendName.Equals(oW.ParentWindowset.GroupName, StringComparison.CurrentCultureIgnoreCase))
                             {
                                 //if sub unit, dont check grilles:
-                                if (oW.SubUnitType == SubUnitTypes.NotSubUnit)
+                                if (oW.SubUnitType == SubUnitTypes.NotSpecified)
                                 {
                                     //Setup Grille Stages:
 
@@ -1117,7 +1117,7 @@ namespace WeltaRia.BusinessLogic
                                 if (string.IsNullOrEmpty(globalChange.GroupBackendName) || globalChange.GroupBackendName.Equals(oW.ParentWindowset.GroupName, StringComparison.CurrentCultureIgnoreCase))
                                 {
                                     //if sub unit, dont apply grilles:
-                                    if (oW.SubUnitType == SubUnitTypes.NotSubUnit)
+                                    if (oW.SubUnitType == SubUnitTypes.NotSpecified)
                                     {
                                         bool windowChanged = false;
                                         string visualIndicator = oW.VisualIndicator;

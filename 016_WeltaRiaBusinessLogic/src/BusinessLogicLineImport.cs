@@ -356,16 +356,16 @@ namespace WeltaRia.BusinessLogic
         }
 
         /// <summary>
-        /// Constant returns the configured value; MatchedValue returns the raw value read from the
+        /// UseSpecifiedValue returns the configured value; UseSourceValue returns the raw value read from the
         /// named source pair.
         /// </summary>
         private string GetValueFromValue(FENMEROImportOutputValue value, string matchedValueFromInput)
         {
             switch (value.ValueType)
             {
-                case FENMEROImportValueTypes.Constant:
+                case FENMEROImportValueTypes.UseSpecifiedValue:
                     return value.Value;
-                case FENMEROImportValueTypes.MatchedValue:
+                case FENMEROImportValueTypes.UseSourceValue:
                     return matchedValueFromInput;
             }
             throw new NotImplementedException(string.Format("input type {0} was not correctly handled", value.ValueType));
@@ -416,7 +416,7 @@ namespace WeltaRia.BusinessLogic
 
             // Numeric comparisons cannot run without match values, which this overload does not
             // take.
-            if (matchType == FENMEROImportMatchTypes.LessThan || matchType == FENMEROImportMatchTypes.GreaterThan || matchType == FENMEROImportMatchTypes.Between)
+            if (matchType == FENMEROImportMatchTypes.LessThan || matchType == FENMEROImportMatchTypes.GreaterThan || matchType == FENMEROImportMatchTypes.Range)
             {
                 throw new ArgumentException(string.Format("{0} has been passed with invalid arguments; either valuematch was not specified",
                     matchType));
@@ -429,14 +429,14 @@ namespace WeltaRia.BusinessLogic
             switch (matchType)
             {
                 // Always true, even for null or empty input.
-                case FENMEROImportMatchTypes.DoesNotMatterDoNotCheck:
+                case FENMEROImportMatchTypes.Any:
                     {
                         return true;
                     }
-                case FENMEROImportMatchTypes.IsIs:
+                case FENMEROImportMatchTypes.Exact:
                 case FENMEROImportMatchTypes.Matched:
                     {
-                        // A null valueToCheck throws here and in the Begins and Ends cases;
+                        // A null valueToCheck throws here and in the StartsWith and EndsWith cases;
                         // Contains uses the null-tolerant extension instead.
                         if (valueToCheck.Equals(inputValue, StringComparison.OrdinalIgnoreCase))
                         {
@@ -444,9 +444,9 @@ namespace WeltaRia.BusinessLogic
                         }
                         break;
                     }
-                case FENMEROImportMatchTypes.Begins:
+                case FENMEROImportMatchTypes.StartsWith:
                     {
-                        // An empty inputValue matches every string under Begins, Ends and
+                        // An empty inputValue matches every string under StartsWith, EndsWith and
                         // Contains.
                         if (valueToCheck.StartsWith(inputValue, StringComparison.OrdinalIgnoreCase))
                         {
@@ -454,7 +454,7 @@ namespace WeltaRia.BusinessLogic
                         }
                         break;
                     }
-                case FENMEROImportMatchTypes.Ends:
+                case FENMEROImportMatchTypes.EndsWith:
                     {
                         if (valueToCheck.EndsWith(inputValue, StringComparison.OrdinalIgnoreCase))
                         {
@@ -490,7 +490,7 @@ namespace WeltaRia.BusinessLogic
                         // 5.
                         return matched;
                     }
-                case FENMEROImportMatchTypes.Between:
+                case FENMEROImportMatchTypes.Range:
                     {
                         decimal inputMin = decimal.Parse(valueMatch1);
                         decimal inputMax = decimal.Parse(valueMatch2);

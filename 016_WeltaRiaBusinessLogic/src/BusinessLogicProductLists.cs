@@ -42,7 +42,7 @@ namespace WeltaRia.BusinessLogic
             questions.AddBrand(mainQuestions, mainDataAccess.CurrentBrandID, mainDataAccess.ConfiguratorImagesRelativePath);
 
             // With merging off, only the main brand's tile and questions are used.
-            if (productList.TileMergeMethod != ProductListTileMergeMethods.Off)
+            if (productList.TileMergeMethod != ProductListTileMergeMethods.None)
             {
                 foreach (var alternateDataAccess in allDataAccess.ProductSelectionBrands)
                 {

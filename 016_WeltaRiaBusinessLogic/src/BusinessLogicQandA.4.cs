@@ -408,7 +408,7 @@ namespace WeltaRia.BusinessLogic
                             Question q = qg.Questions[oQ.BackendName];
                             if (q != null)
                             {
-                                if (q.Visible || (ConsiderCommonAlwaysDisplayQuestionsVisible && q.CommonLogicValue == CommonLogicValues.ALWAYS_DISPLAY))
+                                if (q.Visible || (ConsiderCommonAlwaysDisplayQuestionsVisible && q.CommonLogicValue == CommonLogicValues.AlwaysDisplay))
                                 {
                                     Ret = false;
                                     break;

@@ -777,8 +777,8 @@ namespace WeltaRia.BusinessLogic
 
             qi.QuestionText = WeltaRia.BusinessLogic.Resources.Strings.StackingTypeQuestionText;
 
-            // Every stacking type other than CustomAlignment is shown as standard alignment.
-            if (windowset.StackingType == StackingTypes.CustomAlignment)
+            // Every stacking type other than Custom is shown as standard alignment.
+            if (windowset.StackingType == StackingTypes.Custom)
             {
                 qi.AnswerText = WeltaRia.BusinessLogic.Resources.Strings.StackingTypeAnswerTextCustomAlignment;
             }

@@ -521,9 +521,9 @@ namespace WeltaRia.BusinessLogic
             paramInfo.AllowCustomAlignmentAnswer = allowCustomAlignment;
 
             // Custom alignment is used only if it is allowed and the user chose it. A
-            // CustomAlignment choice that is no longer allowed falls back to the width-based type.
+            // Custom choice that is no longer allowed falls back to the width-based type.
             bool useCustomAlignment = (allowCustomAlignment
-                                        && paramInfo.BeforeStackingRulesDisplayed.StackingType == StackingTypes.CustomAlignment);
+                                        && paramInfo.BeforeStackingRulesDisplayed.StackingType == StackingTypes.Custom);
 
             var stackingType = DetermineSideBySideStackingType(paramInfo.BeforeStackingRulesDisplayed, useCustomAlignment);
 
@@ -543,11 +543,11 @@ namespace WeltaRia.BusinessLogic
         /// <returns></returns>
         public static StackingTypes DetermineSideBySideStackingType(BeforeStackingRulesDisplayedParameters bsrdp, bool useCustomAlignment)
         {
-            var stackingType = StackingTypes.None;
+            var stackingType = StackingTypes.NotSet;
 
             if (useCustomAlignment)
             {
-                stackingType = StackingTypes.CustomAlignment;
+                stackingType = StackingTypes.Custom;
             }
             else
             {
@@ -557,17 +557,17 @@ namespace WeltaRia.BusinessLogic
                 // applies.
                 if (numberWide == 1)
                 {
-                    stackingType = StackingTypes.SideBySide;
+                    stackingType = StackingTypes.OneWide;
                 }
                 else if ((bsrdp.EnableMatchLowerStacking)
                     && (bsrdp.LowerWindowset != null)
                     && (bsrdp.LowerWindowset.NumberWide == numberWide))
                 {
-                    stackingType = StackingTypes.MatchProportions;
+                    stackingType = StackingTypes.MatchLowerUnit;
                 }
                 else // Widths won't match
                 {
-                    stackingType = StackingTypes.None;
+                    stackingType = StackingTypes.NotSet;
                 }
             }
 
@@ -723,10 +723,10 @@ namespace WeltaRia.BusinessLogic
                 bool bIsNonSelectable = (ePointStatus == StackingPointStatus.Selected);
                 PrimeContainer oContainer = null;
 
-                // Disabled points get no circle and no container. They still get a StackingPoint
+                // Filtered points get no circle and no container. They still get a StackingPoint
                 // with null drawing parts, so StackingPoints stays index-aligned with
                 // StackingConnectionPoints.
-                if (ePointStatus != StackingPointStatus.Disabled)
+                if (ePointStatus != StackingPointStatus.Filtered)
                 {
                     int iCurY = (int)oP.Y;
                     int iCurX = (int)oP.X;
@@ -805,7 +805,7 @@ namespace WeltaRia.BusinessLogic
 
                 // Numbers count only the selectable points, so they stay consecutive on screen, 1,
                 // 2, 3…, even when selected or disabled points sit between them.
-                if (ePointStatus == StackingPointStatus.Selectable)
+                if (ePointStatus == StackingPointStatus.NotSelected)
                 {
                     // We first add to the StackingPoints list, which is in direct alignment with
                     // the stacking points list of the existing window.
@@ -1207,7 +1207,7 @@ namespace WeltaRia.BusinessLogic
             if (oALSelectedPoints.Count <= 0)
             {
                 // First selection, all selectable
-                return StackingPointStatus.Selectable;
+                return StackingPointStatus.NotSelected;
             }
 
             // Locate this point prior to the last point, return which type it is.
@@ -1229,16 +1229,16 @@ namespace WeltaRia.BusinessLogic
                 // selected point, not the rightmost one, is the reference.
                 if (oPQuery.X <= oLastPoint.X)
                 {
-                    return StackingPointStatus.Disabled;
+                    return StackingPointStatus.Filtered;
                 }
                 else
                 {
-                    return StackingPointStatus.Selectable;
+                    return StackingPointStatus.NotSelected;
                 }
             }
             else
             {
-                return StackingPointStatus.Selectable;
+                return StackingPointStatus.NotSelected;
             }
         }
         #endregion

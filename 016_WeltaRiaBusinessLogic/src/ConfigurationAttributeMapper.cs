@@ -51,7 +51,7 @@ namespace WeltaRia.BusinessLogic
               {
                 localWindow = localWindowSet.Windows[result.Attribute.WindowIndex];
 
-                if (localWindow != null && result.Attribute.UnitType == UnitTypes.SubUnit && result.Attribute.SubUnitType != SubUnitTypes.None)
+                if (localWindow != null && result.Attribute.UnitType == UnitTypes.SubUnit && result.Attribute.SubUnitType != SubUnitTypes.NotSpecified)
                 {
                   if (!string.IsNullOrEmpty(result.Attribute.SubUnitName))
                   {
@@ -229,7 +229,7 @@ namespace WeltaRia.BusinessLogic
         {
           window = windowset.Windows[attribute.WindowIndex];
 
-          if (window != null && attribute.UnitType == UnitTypes.SubUnit && attribute.SubUnitType != SubUnitTypes.None)
+          if (window != null && attribute.UnitType == UnitTypes.SubUnit && attribute.SubUnitType != SubUnitTypes.NotSpecified)
           {
             if (!string.IsNullOrEmpty(attribute.SubUnitName))
             {
@@ -1084,7 +1084,7 @@ namespace WeltaRia.BusinessLogic
     private string GetMappingSource()
     {
       // The sub unit line opens a parenthesis that is never closed.
-      return (Attribute.SubUnitType == SubUnitTypes.None ? string.Empty : Environment.NewLine + " (Sub unit type: " + Attribute.SubUnitType.ToString())
+      return (Attribute.SubUnitType == SubUnitTypes.NotSpecified ? string.Empty : Environment.NewLine + " (Sub unit type: " + Attribute.SubUnitType.ToString())
         + (string.IsNullOrEmpty(Attribute.Name) ? string.Empty : Environment.NewLine + "Name: " + Attribute.Name) + Environment.NewLine
         + (MappingValueActual == null ? "Answer: " : "Expected answer: ") + Attribute.Value + Environment.NewLine
         + (MappingValueActual == null ? string.Empty : "Actual answer: " + MappingValueActual);

@@ -3837,7 +3837,7 @@ namespace WeltaRia.BusinessLogic
 				AWindowset oWS = this.AddFormBusinessLogic.RetrieveChosenWindowsetObject(windowSetId, brandId, this.WindowGroup, false, false);
 				if (oWS == null)
 					return InitiateSessionFromWindowSetIDResult.InvalidWindowSet;
-				if (oWS.ObjectType != WindowObjectTypes.Window)
+				if (oWS.ObjectType != WindowObjectTypes.Normal)
 					return InitiateSessionFromWindowSetIDResult.InvalidWindowSet;
 				if (!WindowsetIsAccessibleInTree(oWS))
 					return InitiateSessionFromWindowSetIDResult.WindowSetNotPresentInProductTree;

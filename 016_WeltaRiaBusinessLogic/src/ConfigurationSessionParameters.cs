@@ -96,9 +96,9 @@ namespace WeltaRia.BusinessLogic
             this.WindowGroup = WindowGroup;
             this.ConfigurationSessionPerformanceInfo = configurationSessionPerformanceInfo;
             this.SpecialOrderUnitByDefault = SpecialOrderUnitByDefault;
-            // Return code and supplement start at Default and empty so a session that exits
+            // Return code and supplement start at Normal and empty so a session that exits
             // without setting them still reports a defined result.
-            this.ReturnCode = ConfiguratorReturnCode.Default;
+            this.ReturnCode = ConfiguratorReturnCode.Normal;
             // Starts empty rather than null so readers of the supplement need no null check.
             this.ReturnCodeSupplement = String.Empty;
             this.ClientInfo = oClientInfo;

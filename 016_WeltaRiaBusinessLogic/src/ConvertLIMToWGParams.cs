@@ -74,7 +74,7 @@ namespace WeltaRia.BusinessLogic
             ScreensRequired = false;
             CheckPKUpdate = false;
             Preferences = null;
-            LoadAssessmentConfiguration = TQWinAssessmentTypes.Unknown;
+            LoadAssessmentConfiguration = TQWinAssessmentTypes.None;
             Context = WindowGroupContexts.Quoting;
             ParentConfiguratorType = null;
             ForCopy = false;

@@ -100,7 +100,7 @@ namespace WeltaRia.BusinessLogic
             foreach (var subTile in tiles)
             {
                 MultiBrandProductListTile multiBrandTile;
-                if (mergeMethod != ProductListTileMergeMethods.Off && mergeMethod == ProductListTileMergeMethods.BackendName)
+                if (mergeMethod != ProductListTileMergeMethods.None && mergeMethod == ProductListTileMergeMethods.BackendName)
                 {
                     _indexForBackendNameMerging.TryGetValue(subTile.BackendName, out multiBrandTile);
                 }
@@ -117,7 +117,7 @@ namespace WeltaRia.BusinessLogic
                     multiBrandTile = new MultiBrandProductListTile(_list.Count, subTile, mergeMethod, brandImagesPath);
                     _list.Add(multiBrandTile);
 
-                    if (mergeMethod != ProductListTileMergeMethods.Off && mergeMethod == ProductListTileMergeMethods.BackendName)
+                    if (mergeMethod != ProductListTileMergeMethods.None && mergeMethod == ProductListTileMergeMethods.BackendName)
                     {
                         _indexForBackendNameMerging.Add(subTile.BackendName, multiBrandTile);
                     }

@@ -65,7 +65,7 @@ namespace WeltaRia.BusinessLogic {
                 State = ProductTreeInfo.ProductTreeStates.MullUnit,
                 LowerWindowset = lowerWindowset,
                 RequiredBrandID = lowerWindowset.DataAccess.CurrentBrandID,
-                MullingWorkflow = MullingWorkflows.StandardStack
+                MullingWorkflow = MullingWorkflows.StandardStacking
             };
         }
 
@@ -81,7 +81,7 @@ namespace WeltaRia.BusinessLogic {
                 State = ProductTreeInfo.ProductTreeStates.MullUnit,
                 SelectedMullingSites = selectedMullingSites,
                 RequiredBrandID = selectedMullingSites.First().WindowSet.DataAccess.CurrentBrandID, //Have to require that the brand that owns the new WindowSet must be the same as the one that owns the adjacent WindowSet(s) 
-                MullingWorkflow = MullingWorkflows.SidebySide
+                MullingWorkflow = MullingWorkflows.AddSideBySide
             };
         }
 
@@ -105,7 +105,7 @@ namespace WeltaRia.BusinessLogic {
                 State = ProductTreeInfo.ProductTreeStates.ReplaceSingleWindowset,
                 LowerWindowset = lowerWindowset,
                 RequiredBrandID = windowsetBeingReplaced.DataAccess.CurrentBrandID, //Have to require that the brand that owns the windowsetBeingReplaced must be the same as the one that owns the adjacent one (lowerWindowset)
-                MullingWorkflow = MullingWorkflows.StandardStack,
+                MullingWorkflow = MullingWorkflows.StandardStacking,
                 WindowsetBeingReplaced = windowsetBeingReplaced
             };
         }
@@ -120,7 +120,7 @@ namespace WeltaRia.BusinessLogic {
                 State = ProductTreeInfo.ProductTreeStates.ReplaceSingleWindowset,
                 SelectedMullingSites = selectedMullingSites,
                 RequiredBrandID = selectedMullingSites.First().WindowSet.DataAccess.CurrentBrandID, //Have to require that the brand that owns the new WindowSet must be the same as the one that owns the adjacent WindowSet(s) 
-                MullingWorkflow = MullingWorkflows.SidebySide,
+                MullingWorkflow = MullingWorkflows.AddSideBySide,
                 WindowsetBeingReplaced = windowsetBeingReplaced
             };
         }
@@ -156,8 +156,8 @@ namespace WeltaRia.BusinessLogic {
                 switch (MullingWorkflow) {
                     case MullingWorkflows.SingleFrame:
                         return false;
-                    case MullingWorkflows.StandardStack:
-                    case MullingWorkflows.SidebySide:
+                    case MullingWorkflows.StandardStacking:
+                    case MullingWorkflows.AddSideBySide:
                         return true;
                     default:
                         throw new NotImplementedException();

@@ -85,9 +85,9 @@ namespace WeltaRia.BusinessLogic
                     foreach (XElement subunitElem in winSetElem.Elements("subunit"))
                     {
                         ConfigurationAttribute attribute = new ConfigurationAttribute();
-                        // Unknown is the default for a subunit whose type element is absent or
+                        // NotSpecified is the default for a subunit whose type element is absent or
                         // holds an unrecognised name.
-                        attribute.SubUnitType = SubUnitTypes.Unknown;
+                        attribute.SubUnitType = SubUnitTypes.NotSpecified;
                         XElement tempSubUnitElem = subunitElem.Element("subunittype");
                         if (tempSubUnitElem != null)
                         {
@@ -97,7 +97,7 @@ namespace WeltaRia.BusinessLogic
                             {
                                 // The match ignores case, so "Casement" and "casement" both map to
                                 // the same enum member; a value matching no member leaves the type
-                                // as Unknown and the attribute is still added.
+                                // as NotSpecified and the attribute is still added.
                                 if (tempSubUnitElem.Value.ToLower() == type.ToString().ToLower())
                                 {
                                     attribute.WindowIndex = 0;

@@ -27,9 +27,9 @@ Partial Public Class GP25
         Dim JoineryAngle As Double, segXEnd, segYEnd As Double
         ' JoineryAngle is only read from the segments when at least one of them is a line. For two
         ' arcs it stays 0, so every PI / 2 and PI test below falls through to its last branch.
-        If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+        If oCompSeg1.Seg.SegmentType = SegmentTypes.Line Or oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
             Dim segXStart, segYStart As Double
-            If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oCompSeg1.Seg.SegmentType = SegmentTypes.Line Then
                 segXStart = oCompSeg1.LineSeg.StartX
                 segYStart = oCompSeg1.LineSeg.StartY
             Else
@@ -39,7 +39,7 @@ Partial Public Class GP25
                 segXStart = oCompSeg1.RadSeg.CenterX + oCompSeg1.RadSeg.Radius * Cos(JoineryAngle)
                 segYStart = oCompSeg1.RadSeg.CenterY + oCompSeg1.RadSeg.Radius * Sin(JoineryAngle)
             End If
-            If oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
                 segXEnd = oCompSeg2.LineSeg.EndX
                 segYEnd = oCompSeg2.LineSeg.EndY
             Else
@@ -69,7 +69,7 @@ Partial Public Class GP25
                 Case CSOrientation.Head
                     Select Case oCompSeg2.Orientation
                         Case CSOrientation.Head
-                            If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                            If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius And oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                 ' Two head arcs whose angles meet end to start take the full HeadO
                                 ' + HeadT on both. The angles are compared exactly, with no
                                 ' tolerance.
@@ -97,7 +97,7 @@ Partial Public Class GP25
                                             fSettings(1) = CSettings.HeadO + CSettings.HeadT
                                     End Select
                                 End If
-                            ElseIf oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                            ElseIf oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                 fSettings(0) = CSettings.HeadO + CSettings.HeadT
                                 fSettings(1) = CSettings.HeadO + CSettings.HeadT
                             ElseIf oCompSeg1.LineSeg.StartY = oCompSeg1.LineSeg.EndY Or oCompSeg2.LineSeg.StartY = oCompSeg2.LineSeg.EndY Then
@@ -139,7 +139,7 @@ Partial Public Class GP25
                         Case CSOrientation.LeftSide, CSOrientation.RightSide
                             'With support for Eye tops bent in two places we need to test for them in the tests below
                             ' since they currently ( 12/13/95 ) do not get joint angle set properly
-                            If JoineryAngle + 0.03125 > PI / 2 And JoineryAngle - 0.03125 < PI / 2 And oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+                            If JoineryAngle + 0.03125 > PI / 2 And JoineryAngle - 0.03125 < PI / 2 And oCompSeg1.Seg.SegmentType = SegmentTypes.Line And oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
                                 ' With both segments lines and the joint within 1/32 rad (about
                                 ' 1.8 degrees) of PI / 2, RectHead sets a rectangular corner.
                                 ' Element 0 is the head and element 1 the side, with LeftSide or
@@ -170,12 +170,12 @@ Partial Public Class GP25
                                         End If
                                 End Select
                             ElseIf JoineryAngle > PI / 2 Then
-                                If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                                If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                     ConstrT = CSettings.RadExtEyeSide
                                 Else
                                     ConstrT = CSettings.PolyTrapSSide
                                 End If
-                                If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                                If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                     Select Case ConstrT
                                         Case ConstructionType.LapHeadThrough
                                             fSettings(0) = CSettings.HeadO + CSettings.HeadT
@@ -247,7 +247,7 @@ Partial Public Class GP25
                             Else
                                 ' Acute joint: RadQEyeTSide for arcs, PolyTrapTSide for lines. The
                                 ' head keeps HeadO + HeadT in every construction here.
-                                If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                                If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                     ConstrT = CSettings.RadQEyeTSide
                                 Else
                                     ConstrT = CSettings.PolyTrapTSide
@@ -281,7 +281,7 @@ Partial Public Class GP25
                         ' ends get HeadO + HeadT; between two lines they get only HeadO.
                         Case CSOrientation.LeftStepHead
                             ConstrT = ConstructionType.Miter
-                            If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                            If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                 fSettings(0) = CSettings.HeadO + CSettings.HeadT
                                 fSettings(1) = CSettings.HeadO + CSettings.HeadT
                             Else
@@ -290,7 +290,7 @@ Partial Public Class GP25
                             End If
                         Case CSOrientation.RightStepHead
                             ConstrT = ConstructionType.Miter
-                            If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                            If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                 fSettings(0) = CSettings.HeadO + CSettings.HeadT
                                 fSettings(1) = CSettings.HeadO + CSettings.HeadT
                             Else
@@ -301,7 +301,7 @@ Partial Public Class GP25
                         ' and anything else PolyPointSill. The head keeps HeadO + HeadT, and only
                         ' LapSillThrough drops SillT from the sill.
                         Case CSOrientation.Sill
-                            If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                            If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                 ConstrT = CSettings.RadEyeSill
                             ElseIf JoineryAngle + 0.03125 > PI / 2 And JoineryAngle - 0.03125 < PI / 2 Then
                                 ConstrT = CSettings.RectSill
@@ -330,7 +330,7 @@ Partial Public Class GP25
                         Case CSOrientation.Head
                             'With support for Eye tops bent in two places we need to test for them in the tests below
                             ' since they currently ( 12/13/95 ) do not get joint angle set properly
-                            If JoineryAngle + 0.03125 > PI / 2 And JoineryAngle - 0.03125 < PI / 2 And oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+                            If JoineryAngle + 0.03125 > PI / 2 And JoineryAngle - 0.03125 < PI / 2 And oCompSeg1.Seg.SegmentType = SegmentTypes.Line And oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
                                 ConstrT = CSettings.RectHead
                                 Select Case ConstrT
                                     Case ConstructionType.LapHeadThrough
@@ -357,7 +357,7 @@ Partial Public Class GP25
                                         fSettings(1) = CSettings.HeadO + CSettings.HeadT
                                 End Select
                             ElseIf JoineryAngle > PI / 2 Then
-                                If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                                If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                     ConstrT = CSettings.RadExtEyeSide
                                 Else
                                     ConstrT = CSettings.PolyTrapSSide
@@ -368,7 +368,7 @@ Partial Public Class GP25
                                 ' HeadO + HeadT, and element 1 always gets the head total. A head
                                 ' total of 1.5 with fLeft 1.0 gives (1.0, 1.5); a head total of
                                 ' 0.75 with fLeft 1.0 gives (0.75, 0.75).
-                                If (oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment) And (JoineryAngle + 0.03125 > PI And JoineryAngle - 0.03125 < PI) Then
+                                If (oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius) And (JoineryAngle + 0.03125 > PI And JoineryAngle - 0.03125 < PI) Then
                                     ConstrT = ConstructionType.Miter
                                     Dim fLeft As Single
                                     If oCompSeg1.Orientation = CSOrientation.LeftSide And CSettings.LeftSideO + CSettings.LeftSideT <> 0 Then
@@ -415,7 +415,7 @@ Partial Public Class GP25
                                 ' Acute joint from the side: the side keeps its full total in
                                 ' every construction, and only LapHeadThrough trims the head to
                                 ' HeadO.
-                                If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                                If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                     ConstrT = CSettings.RadQEyeTSide
                                 Else
                                     ConstrT = CSettings.PolyTrapTSide
@@ -613,7 +613,7 @@ Partial Public Class GP25
                         ' sill keeps SillO + SillT in every case, and LapHeadThrough trims the
                         ' head to HeadO.
                         Case CSOrientation.Head
-                            If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+                            If oCompSeg1.Seg.SegmentType = SegmentTypes.Line And oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
                                 ConstrT = CSettings.PolyPointSill
                             Else
                                 ConstrT = CSettings.RadEyeSill
@@ -802,7 +802,7 @@ Partial Public Class GP25
         ' gives 0, a square cut, and 2 * PI / 3 again gives PI / 6. That is why the branches above
         ' assign ConstrT even where the offsets do not depend on it: changing it there changes the
         ' cut here.
-        If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+        If oCompSeg1.Seg.SegmentType = SegmentTypes.Line And oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
             If ConstrT = ConstructionType.Miter Then
                 ' The ends to cut are chosen with the same 1/32 test. If oCompSeg1's start meets
                 ' oCompSeg2's end, those two ends are cut; otherwise oCompSeg2's start and
@@ -824,7 +824,7 @@ Partial Public Class GP25
                     oCompSeg1.EndCutAngle = Abs(JoineryAngle - PI / 2)
                 End If
             End If
-        ElseIf oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+        ElseIf oCompSeg1.Seg.SegmentType = SegmentTypes.Radius And oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
             ' Two arcs get a square cut. The sign of oCompSeg1's StartCutAngle picks the end: a
             ' non-negative value leaves the start alone and zeroes EndCutAngle, while a negative
             ' value is replaced by 0. oCompSeg2 is not touched.
@@ -847,7 +847,7 @@ Partial Public Class GP25
             ' line in oCompSeg1 is kept as is when oCompSeg1First is True, and a line in oCompSeg2
             ' is kept when it is False. On reversal iCorrect becomes -1 and negates the first
             ' offset handed to GetConnectionLoc, to match the flipped direction.
-            If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oCompSeg1.Seg.SegmentType = SegmentTypes.Line Then
                 oCompSegm = oCompSeg1
                 oCompSegr = oCompSeg2
                 If oCompSeg1First = False Then

@@ -20,7 +20,6 @@ namespace WeltaRia.Data
     {
         None = 0x00,
         BackendName = 0x01,
-        Off = None,
     }
 
     /// <summary>

@@ -640,10 +640,10 @@ namespace WeltaRia.Data
 
             sql.Append(" inner join CustomInclusions");
 
-            // Rows stored under CustomLocation.All match every location, in addition to rows for
+            // Rows stored under CustomLocation.Both match every location, in addition to rows for
             // the requested one.
             sql.Append(" on CustomInclusions.WindowSetIncluded = WindowSets.WindowSetID where CustomInclusions.WindowSetID = ").Append(windowSetID)
-                .Append(" and (CustomInclusions.Location = ").Append(Convert.ToInt32(location)).Append(" or CustomInclusions.Location = ").Append(Convert.ToInt32(CustomLocation.All)).Append(")");
+                .Append(" and (CustomInclusions.Location = ").Append(Convert.ToInt32(location)).Append(" or CustomInclusions.Location = ").Append(Convert.ToInt32(CustomLocation.Both)).Append(")");
 
 
 

@@ -50,7 +50,7 @@ namespace WeltaRia.Data
                             // StandardID is parsed through its string form, so a null value or a
                             // string that is not a Guid throws FormatException.
                             qc.ID = new Guid(rdr["StandardID"].ToString());
-                            qc.QuickCodeType = QuickCodeTypes.WSQC;
+                            qc.QuickCodeType = QuickCodeTypes.WindowsetXML;
                             qc.StopAtLayout = false;
                             qc.WSID = Convert.ToInt32(rdr["WSID"]);
                             ql.Add(qc);
@@ -83,7 +83,7 @@ namespace WeltaRia.Data
                         qc.BrandID = dataAccess.CurrentBrandID;
                         qc.Code = (string)rdr["QuickCode"];
                         qc.ID = new Guid(rdr["StandardID"].ToString());
-                        qc.QuickCodeType = QuickCodeTypes.WSQC2;
+                        qc.QuickCodeType = QuickCodeTypes.WindowSetNoXML;
                         qc.StopAtLayout = false;
                         qc.WSID = Convert.ToInt32(rdr["WSID"]);
                         // Height, Width and NumberWide are converted without a DBNull check; a
@@ -137,7 +137,7 @@ namespace WeltaRia.Data
                             // table.
                             qc.Code = (string)rdr["Code"];
                             qc.ID = new Guid(rdr["ID"].ToString());
-                            qc.QuickCodeType = QuickCodeTypes.Standard;
+                            qc.QuickCodeType = QuickCodeTypes.Normal;
                             qc.StopAtLayout = Convert.ToBoolean(rdr["StopAtLayout"]);
                             qc.WSID = Convert.ToInt32(rdr["WindowSetID"]);
                             qc.NumberWide = Convert.ToInt32(rdr["NumberWide"]);
@@ -206,7 +206,7 @@ namespace WeltaRia.Data
                             // an empty string instead of throwing.
                             qc.Code = rdr["QuickCode"].ToString();
                             qc.ID = new Guid(rdr["ID"].ToString());
-                            qc.QuickCodeType = QuickCodeTypes.WindowSetStandard;
+                            qc.QuickCodeType = QuickCodeTypes.FullyConfigured;
                             qc.StopAtLayout = false;
                             if (rdr["Description"] != DBNull.Value)
                             {
@@ -326,7 +326,7 @@ namespace WeltaRia.Data
                 }
                 cmdTxt += " (Type = " + ((int)TemplateTypes.Product).ToString() + " AND ID = " + ((int)wtc.BaseProductType).ToString() + ")";
             }
-            if (wtc.SubUnitType != SubUnitTypes.None)
+            if (wtc.SubUnitType != SubUnitTypes.NotSpecified)
             {
                 if (firstRecord)
                 {
@@ -670,22 +670,22 @@ namespace WeltaRia.Data
         /// </summary>
         internal static void GetRoundTypeOperators(PricingReturnCodes RoundType, out string WidthOperator, out string HeightOperator)
         {
-            if (RoundType == PricingReturnCodes.Success)
+            if (RoundType == PricingReturnCodes.NoRound)
             {
                 WidthOperator = "=";
                 HeightOperator = "=";
             }
-            else if (RoundType == PricingReturnCodes.WidthRoundedUp)
+            else if (RoundType == PricingReturnCodes.RoundWidth)
             {
                 WidthOperator = "=";
                 HeightOperator = ">";
             }
-            else if (RoundType == PricingReturnCodes.HeightRoundedUp)
+            else if (RoundType == PricingReturnCodes.RoundHeight)
             {
                 WidthOperator = ">";
                 HeightOperator = "=";
             }
-            else if (RoundType == PricingReturnCodes.BothRoundedUp)
+            else if (RoundType == PricingReturnCodes.RoundAll)
             {
                 WidthOperator = ">";
                 HeightOperator = ">";
@@ -698,10 +698,9 @@ namespace WeltaRia.Data
         }
 
         /// <summary>
-        /// Builds the order in which rounding outcomes are tried. Success always comes first, and
-        /// the other three follow in an order set by RoundingLogic. For example,
-        /// RoundAccordingToWidthWeighedAverage gives Success, WidthRoundedUp, BothRoundedUp,
-        /// HeightRoundedUp. ByHeight reports which weighted average applies. Unknown values throw.
+        /// Builds the order in which rounding outcomes are tried. NoRound always comes first, and
+        /// the other three follow in an order set by RoundingLogic. For example, Width gives
+        /// NoRound, RoundWidth, RoundAll, RoundHeight. ByHeight reports which weighted average applies. Unknown values throw.
         /// </summary>
         internal static void DetermineRoundingOrderOfPrecedence(RoundFirst RoundingLogic,
                                             out PricingReturnCodes[] OrderOfPrecedence,
@@ -711,40 +710,40 @@ namespace WeltaRia.Data
             PricingReturnCodes tclass2;
             PricingReturnCodes tclass3;
 
-            if (RoundingLogic == RoundFirst.RoundUpHeightAccordingToHeightWeighedAverage)
+            if (RoundingLogic == RoundFirst.HeightRoundAll)
             {
                 ByHeight = true;
-                tclass1 = PricingReturnCodes.WidthRoundedUp;
-                tclass2 = PricingReturnCodes.HeightRoundedUp;
-                tclass3 = PricingReturnCodes.BothRoundedUp;
+                tclass1 = PricingReturnCodes.RoundWidth;
+                tclass2 = PricingReturnCodes.RoundHeight;
+                tclass3 = PricingReturnCodes.RoundAll;
             }
-            else if (RoundingLogic == RoundFirst.RoundUpWidthAccordingToHeightWeighedAverage)
+            else if (RoundingLogic == RoundFirst.WidthRoundAll)
             {
                 ByHeight = false;
-                tclass1 = PricingReturnCodes.HeightRoundedUp;
-                tclass2 = PricingReturnCodes.WidthRoundedUp;
-                tclass3 = PricingReturnCodes.BothRoundedUp;
+                tclass1 = PricingReturnCodes.RoundHeight;
+                tclass2 = PricingReturnCodes.RoundWidth;
+                tclass3 = PricingReturnCodes.RoundAll;
             }
-            else if (RoundingLogic == RoundFirst.RoundAccordingToHeightWeighedAverage)
+            else if (RoundingLogic == RoundFirst.Height)
             {
                 ByHeight = true;
-                tclass1 = PricingReturnCodes.HeightRoundedUp;
-                tclass2 = PricingReturnCodes.BothRoundedUp;
-                tclass3 = PricingReturnCodes.WidthRoundedUp;
+                tclass1 = PricingReturnCodes.RoundHeight;
+                tclass2 = PricingReturnCodes.RoundAll;
+                tclass3 = PricingReturnCodes.RoundWidth;
             }
-            else if (RoundingLogic == RoundFirst.RoundAccordingToWidthWeighedAverage)
+            else if (RoundingLogic == RoundFirst.Width)
             {
                 ByHeight = false;
-                tclass1 = PricingReturnCodes.WidthRoundedUp;
-                tclass2 = PricingReturnCodes.BothRoundedUp;
-                tclass3 = PricingReturnCodes.HeightRoundedUp;
+                tclass1 = PricingReturnCodes.RoundWidth;
+                tclass2 = PricingReturnCodes.RoundAll;
+                tclass3 = PricingReturnCodes.RoundHeight;
             }
             else
             {
                 throw new Exception("unhandled RoundFirst enum " + RoundingLogic.ToString());
             }
 
-            OrderOfPrecedence = new PricingReturnCodes[] { PricingReturnCodes.Success, tclass1, tclass2, tclass3 };
+            OrderOfPrecedence = new PricingReturnCodes[] { PricingReturnCodes.NoRound, tclass1, tclass2, tclass3 };
         }
         /// <summary>
         /// Adds answers to the dimensions already in dl for one object. Rows whose dimension is not
@@ -925,7 +924,7 @@ namespace WeltaRia.Data
                             {
                                 // process the dimension answer now because processing of window script 
                                 // later on depends on whether a dimension answer is set
-                                curDim.SetCurrentAnswerAndAnsweredBy(newAnswer, AnsweredBy.AppliedStandard);
+                                curDim.SetCurrentAnswerAndAnsweredBy(newAnswer, AnsweredBy.Standard);
                             }
                         }
                     }

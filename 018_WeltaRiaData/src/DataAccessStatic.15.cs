@@ -563,7 +563,7 @@ namespace WeltaRia.Data
                 TreeNode node = (TreeNode)Tree[i];
                 // Window-set nodes are always kept. Every other node is cast to NormalTreeNode, so
                 // any other non-window-set type will throw here.
-                if (node.NodeType != TreeNodeType.WindowSet)
+                if (node.NodeType != TreeNodeType.Windowset)
                 {
                     NormalTreeNode normalNode = (NormalTreeNode)node; //normal node is of type NormalTreeNode
                     if (normalNode.Children != null)

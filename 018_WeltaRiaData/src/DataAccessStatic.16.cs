@@ -603,17 +603,17 @@ namespace WeltaRia.Data
 										// value; choice dimensions take the answer object. Any
 										// other type still gets AnsweredBy set, but no change is
 										// tracked and no count is added.
-										windowGroup.TrackDimensionChange(objLayoutQuestion, PreferredFloatValue, AnsweredBy.DefaultConfiguratorPreference);
+										windowGroup.TrackDimensionChange(objLayoutQuestion, PreferredFloatValue, AnsweredBy.Preferences);
 										WindowPrefsUsed++;
 										break;
 
 									case QuestionTypes.MultipleChoice:
 									case QuestionTypes.OptionBox:
-										windowGroup.TrackDimensionChange(objLayoutQuestion, PreferredAnswer, AnsweredBy.DefaultConfiguratorPreference);
+										windowGroup.TrackDimensionChange(objLayoutQuestion, PreferredAnswer, AnsweredBy.Preferences);
 										WindowPrefsUsed++;
 										break;
 								} // end switch
-								objLayoutQuestion.AnsweredBy = AnsweredBy.DefaultConfiguratorPreference;
+								objLayoutQuestion.AnsweredBy = AnsweredBy.Preferences;
 							}
 						} // end if
 					} // end foreach
@@ -643,17 +643,17 @@ namespace WeltaRia.Data
 									{
 										case QuestionTypes.Numeric:
 										case QuestionTypes.WholeNumeric:
-											objWindowSet.TrackDimensionChange(objLayoutQuestion, SetPreferredFloatValue, AnsweredBy.DefaultConfiguratorPreference);
+											objWindowSet.TrackDimensionChange(objLayoutQuestion, SetPreferredFloatValue, AnsweredBy.Preferences);
 											WindowPrefsUsed++;
 											break;
 
 										case QuestionTypes.MultipleChoice:
 										case QuestionTypes.OptionBox:
-											objWindowSet.TrackDimensionChange(objLayoutQuestion, SetPreferredAnswer, AnsweredBy.DefaultConfiguratorPreference);
+											objWindowSet.TrackDimensionChange(objLayoutQuestion, SetPreferredAnswer, AnsweredBy.Preferences);
 											WindowPrefsUsed++;
 											break;
 									} // end switch
-									objLayoutQuestion.AnsweredBy = AnsweredBy.DefaultConfiguratorPreference;
+									objLayoutQuestion.AnsweredBy = AnsweredBy.Preferences;
 								}
 							} // end if
 						} // end foreach
@@ -739,22 +739,22 @@ namespace WeltaRia.Data
 										switch (objQuestion.QuestionType)
 										{
 											case QuestionTypes.Numeric:
-												window.TrackQuestionChange(objQuestion, PreferredFloatValue, AnsweredBy.DefaultConfiguratorPreference);
+												window.TrackQuestionChange(objQuestion, PreferredFloatValue, AnsweredBy.Preferences);
 												WindowPrefsUsed++;
 												break;
 											case QuestionTypes.WholeNumeric:
 												// Whole-number questions are given the string value,
 												// while Numeric questions are given the float value.
-												window.TrackQuestionChange(objQuestion, PreferredStringValue, AnsweredBy.DefaultConfiguratorPreference);
+												window.TrackQuestionChange(objQuestion, PreferredStringValue, AnsweredBy.Preferences);
 												WindowPrefsUsed++;
 												break;
 											case QuestionTypes.MultipleChoice:
 											case QuestionTypes.OptionBox:
-												window.TrackQuestionChange(objQuestion, PreferredAnswer, AnsweredBy.DefaultConfiguratorPreference);
+												window.TrackQuestionChange(objQuestion, PreferredAnswer, AnsweredBy.Preferences);
 												WindowPrefsUsed++;
 												break;
 										} // end switch
-										objQuestion.AnsweredBy = AnsweredBy.DefaultConfiguratorPreference;
+										objQuestion.AnsweredBy = AnsweredBy.Preferences;
 										break;
 									} // end if
 								} // end foreach

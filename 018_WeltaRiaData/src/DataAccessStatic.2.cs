@@ -424,7 +424,7 @@ namespace WeltaRia.Data
                     int wsID, GetWindowSet getWindowSetDelegate, IInternalDataAccess dataAccess)
         {
 
-            if ((windowset.ObjectType == WindowObjectTypes.WindowSet)
+            if ((windowset.ObjectType == WindowObjectTypes.Normal)
                         && ((int)dataAccess.CurrentSchemaVersion >= 6))
             {
                 //only merge for legacy data
@@ -474,13 +474,13 @@ namespace WeltaRia.Data
                                 }
 
 
-                                // Across all templates, any single Default sets stockOverride, and
+                                // Across all templates, any single NotSpecified sets stockOverride, and
                                 // any single Exclusion sets flankerOverride.
-                                if (templateWindow.FlankerCallSizeAvailability == FlankerCallSizeAvailability.Default)
+                                if (templateWindow.FlankerCallSizeAvailability == FlankerCallSizeAvailability.NotSpecified)
                                 {
                                     stockOverride = true;
                                 }
-                                else if (templateWindow.FlankerCallSizeAvailability == FlankerCallSizeAvailability.Exclusion)
+                                else if (templateWindow.FlankerCallSizeAvailability == FlankerCallSizeAvailability.Unavailable)
                                 {
                                     flankerOverride = true;
                                 }
@@ -491,11 +491,11 @@ namespace WeltaRia.Data
                     if (stockOverride)
                     {
                         // stock overrides flanker, if it's set for any window object
-                        windowset.FlankerCallSizeAvailability = FlankerCallSizeAvailability.Default;
+                        windowset.FlankerCallSizeAvailability = FlankerCallSizeAvailability.NotSpecified;
                     }
-                    else if (windowset.FlankerCallSizeAvailability != FlankerCallSizeAvailability.Default && flankerOverride)
+                    else if (windowset.FlankerCallSizeAvailability != FlankerCallSizeAvailability.NotSpecified && flankerOverride)
                     {
-                        windowset.FlankerCallSizeAvailability = FlankerCallSizeAvailability.Exclusion;
+                        windowset.FlankerCallSizeAvailability = FlankerCallSizeAvailability.Unavailable;
                     }
                 }
             }

@@ -642,25 +642,25 @@ WHERE StepSets.ID = @stepSetID
                         // SpecialConfigurator variants share one column.
                         switch (stepQuestionType)
                         {
-                            case AvailableStepQuestionTypes.ExtensibleMull:
+                            case AvailableStepQuestionTypes.ExtensibleMullQuestion:
                                 if (reader["ExtensibleMullQuestionID"] != DBNull.Value)
                                 {
                                     step_qid = reader["ExtensibleMullQuestionID"].ToString();
                                 }
                                 break;
-                            case AvailableStepQuestionTypes.GrilleApp:
+                            case AvailableStepQuestionTypes.GrilleAppQuestion:
                                 if (reader["GrilleAppQuestionID"] != DBNull.Value)
                                 {
                                     step_qid = reader["GrilleAppQuestionID"].ToString();
                                 }
                                 break;
-                            case AvailableStepQuestionTypes.GrillePattern:
+                            case AvailableStepQuestionTypes.GrillePatternQuestion:
                                 if (reader["GrillePatternQuestionID"] != DBNull.Value)
                                 {
                                     step_qid = reader["GrillePatternQuestionID"].ToString();
                                 }
                                 break;
-                            case AvailableStepQuestionTypes.Grille:
+                            case AvailableStepQuestionTypes.GrilleQuestion:
                                 if (reader["GrilleQuestionID"] != DBNull.Value)
                                 {
                                     step_qid = reader["GrilleQuestionID"].ToString();
@@ -686,7 +686,7 @@ WHERE StepSets.ID = @stepSetID
                                     step_qid = reader["WindowGroupDimensionID"].ToString();
                                 }
                                 break;
-                            case AvailableStepQuestionTypes.Question:
+                            case AvailableStepQuestionTypes.WindowQuestion:
                                 if (reader["QuestionID"] != DBNull.Value)
                                 {
                                     step_qid = reader["QuestionID"].ToString();
@@ -698,7 +698,7 @@ WHERE StepSets.ID = @stepSetID
                                     step_qid = reader["WindowSetDimensionID"].ToString();
                                 }
                                 break;
-                            case AvailableStepQuestionTypes.Wrapping:
+                            case AvailableStepQuestionTypes.WrappingQuestion:
                                 if (reader["WrappingQuestionID"] != DBNull.Value)
                                 {
                                     step_qid = reader["WrappingQuestionID"].ToString();

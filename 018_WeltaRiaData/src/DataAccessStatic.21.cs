@@ -336,7 +336,7 @@ where r.DoorModelID = @DoorModelID
 
             using (System.Data.IDbCommand cmd = pplusConn.CreateCommand())
             {
-                if (format == AttributesTableFormat.Format2)
+                if (format == AttributesTableFormat.Internationalized)
                 {
                     query = string.Format(query, "AttributesN");
                 }
@@ -413,7 +413,7 @@ where r.DoorModelID = @DoorModelID
                 // The parameter is added before CommandText is set. The order does not matter,
                 // because the SQL text is set once before the command runs.
                 ZALDETIA.LocalDataAccess.DBFactory.AddParameterInt32(cmd, "@groupId", groupID);
-                if (format == AttributesTableFormat.Format2)
+                if (format == AttributesTableFormat.Internationalized)
                 {
                     query = string.Format(query, "AttributesN");
                 }
@@ -473,7 +473,7 @@ where r.DoorModelID = @DoorModelID
 
             using (System.Data.IDbCommand cmd = pplusConn.CreateCommand())
             {
-                if (format == AttributesTableFormat.Format2)
+                if (format == AttributesTableFormat.Internationalized)
                 {
                     query = string.Format(query, "AttributesN");
                 }
@@ -486,7 +486,7 @@ where r.DoorModelID = @DoorModelID
                 ZALDETIA.LocalDataAccess.DBFactory.AddParameterInt32(cmd, "@groupId", groupId);
                 // AttributesN is matched with a Unicode parameter, and Attributes with an ANSI one
                 // plus the date. This branch must match the table chosen above.
-                if (format == AttributesTableFormat.Format2)
+                if (format == AttributesTableFormat.Internationalized)
                 {
                     ZALDETIA.LocalDataAccess.DBFactory.AddParameterUnicodeString(cmd, "@attr1", attr1??string.Empty, 254, false);
                 }

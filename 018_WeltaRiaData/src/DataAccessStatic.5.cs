@@ -36,17 +36,17 @@ namespace WeltaRia.Data
 			{
 				cmd.CommandType = CommandType.Text;
 				string txt = "SELECT Attr3,AttrValue FROM {0} WHERE GroupID = @GroupID AND Attr1 = @Attr1 AND Attr2 = @Attr2";
-				// The effective-date filter and the descending order apply only to the Classic
-				// table on schema 2.0 or later. The Modernized table gets no date filter, so every
+				// The effective-date filter and the descending order apply only to the Original
+				// table on schema 2.0 or later. The Internationalized table gets no date filter, so every
 				// row for each key is read.
-				if (schemaVersion >= DBSchemaVersions.Version_2_0 && tableFormat == AttributesTableFormat.Classic)
+				if (schemaVersion >= DBSchemaVersions.Version_2_0 && tableFormat == AttributesTableFormat.Original)
 				{
 					// PARADIGM PLUS: FILTER BY EFFECTIVE DATE
 					txt += " AND (EffectiveDate <= @EffectiveDate OR EffectiveDate is null) ORDER BY EffectiveDate DESC";
 				}
 				// The table name is filled into the {0} placeholder only after the optional clause
 				// is appended, so both forms of the query get the same name.
-				if (tableFormat == AttributesTableFormat.Modernized)
+				if (tableFormat == AttributesTableFormat.Internationalized)
 				{
 					txt = string.Format(txt, "AttributesN");
 				}
@@ -56,9 +56,9 @@ namespace WeltaRia.Data
 				}
 				cmd.CommandText = txt;
 				DBFactory.AddParameterInt32(cmd, "@GroupID", groupID);
-				// The @EffectiveDate parameter is added only in the Classic branch. That matches
+				// The @EffectiveDate parameter is added only in the Original branch. That matches
 				// the only case where the query text refers to it.
-				if (tableFormat == AttributesTableFormat.Modernized)
+				if (tableFormat == AttributesTableFormat.Internationalized)
 				{
 					// UNICODE NVARCHAR TABLE REQUIRES UNICODE PARAMETERS
 					DBFactory.AddParameterUnicodeString(cmd, "@Attr1", attr1 ?? string.Empty, 254, false);
@@ -257,12 +257,12 @@ namespace WeltaRia.Data
 				}
 				else
 				{
-					if (DataAccess.PKDataMethod == PKDataMethods.DBContent)
+					if (DataAccess.PKDataMethod == PKDataMethods.DBDriven)
 					{
 						ga.Questions = GetGrilleAppQuestions(ga.GAI, WID, WSID, useProductGroupDates, searchKey, OnDemandConnection.Connection, DataAccess, ga.FilterType);
 						SetDefaultAnswer(ga.Questions, ga.ParadigmPlusAppConfigTyped);
 					}
-					else if (DataAccess.PKDataMethod == PKDataMethods.Injected)
+					else if (DataAccess.PKDataMethod == PKDataMethods.FromPK)
 					{
 						// When the embedded Injected.bin is missing, the questions come from
 						// InitDatabaseObjects instead. In that case SetDefaultAnswer is not
@@ -444,12 +444,12 @@ namespace WeltaRia.Data
 				}
 				else
 				{
-					if (DataAccess.PKDataMethod == PKDataMethods.DBContent)
+					if (DataAccess.PKDataMethod == PKDataMethods.DBDriven)
 					{
-						// On the DBContent path SetDefaultAnswer is not called for patterns.
+						// On the DBDriven path SetDefaultAnswer is not called for patterns.
 						gp.Questions = GetGrillePatternQuestions(gp.GPI, WID, WSID, useProductGroupDates, searchKey, OnDemandConnection.Connection, DataAccess);
 					}
-					else if (DataAccess.PKDataMethod == PKDataMethods.Injected)
+					else if (DataAccess.PKDataMethod == PKDataMethods.FromPK)
 					{
 						Stream s = ExtractResource("Injected.bin", System.Reflection.Assembly.GetAssembly(gp.GetType()));
 						if (s != null)

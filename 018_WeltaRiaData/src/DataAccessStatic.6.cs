@@ -203,7 +203,7 @@ namespace WeltaRia.Data
                 // Now, go through the list of grille apps which were missing the cache:
                 foreach (AGrilleApp tempGrilleApp in lstNewGrilleApps)
                 {
-                    if (DataAccess.PKDataMethod == PKDataMethods.Database)
+                    if (DataAccess.PKDataMethod == PKDataMethods.DBDriven)
                     {
                         // In database mode the questions are queried and default answers set.
                         // Product-group data is assumed to be applied by that query, since
@@ -211,9 +211,9 @@ namespace WeltaRia.Data
                         tempGrilleApp.Questions = GetGrilleAppQuestions(tempGrilleApp.GAI, WID, WSID, bUseProductGroups, oProductGroupKey, Connection, DataAccess, tempGrilleApp.FilterType);
                         SetDefaultAnswer(tempGrilleApp.Questions, tempGrilleApp.ParadigmPlusAppConfigTyped);
                     }
-                    else if (DataAccess.PKDataMethod == PKDataMethods.PKDLL)
+                    else if (DataAccess.PKDataMethod == PKDataMethods.FromPK)
                     {
-                        // In PKDLL mode the questions come from an embedded resource in the
+                        // In FromPK mode the questions come from an embedded resource in the
                         // assembly that defines the app's type. If that resource is absent, the
                         // object initialises itself from the window instead.
                         Stream oResourceStream = ExtractResource("Injected.bin", Assembly.GetAssembly(tempGrilleApp.GetType()));
@@ -430,14 +430,14 @@ namespace WeltaRia.Data
                 // Now, go through the list of grille patterns which were missing the cache:
                 foreach (AGrillePattern tempGrillePattern in lstNewGrillePatterns)
                 {
-                    if (DataAccess.PKDataMethod == PKDataMethods.Database)
+                    if (DataAccess.PKDataMethod == PKDataMethods.DBDriven)
                     {
-                        // Unlike the PKDLL branch, no SetDefaultAnswer call follows here for
+                        // Unlike the FromPK branch, no SetDefaultAnswer call follows here for
                         // patterns. Any default answers must come from GetGrillePatternQuestions
                         // itself.
                         tempGrillePattern.Questions = GetGrillePatternQuestions(tempGrillePattern.GPI, WID, WSID, bUseProductGroups, oProductGroupKey, Connection, DataAccess);
                     }
-                    else if (DataAccess.PKDataMethod == PKDataMethods.PKDLL)
+                    else if (DataAccess.PKDataMethod == PKDataMethods.FromPK)
                     {
                         // The embedded resource is looked up in the assembly that defines the
                         // pattern's type. When it is missing, the pattern initialises from the

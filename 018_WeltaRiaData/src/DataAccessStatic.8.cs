@@ -353,13 +353,13 @@ namespace WeltaRia.Data
 
 		/// <summary>
 		/// Fills the given lists with translated display names of every grille app and grille
-		/// pattern question. It only does so for PKDataMethods.GetSQLReady. A null list skips its
+		/// pattern question. It only does so for PKDataMethods.DBDriven. A null list skips its
 		/// table. If a query fails, the method returns quietly; in that case the pattern list stays
 		/// unfilled even when it was requested.
 		/// </summary>
 		internal static void GetAllGrilleAppAndGrillePatternQuestionDisplayNames(System.Collections.Generic.List<string> AllGrilleAppQuestions, System.Collections.Generic.List<string> AllGrillePatternQuestions, System.Data.IDbConnection Connection, bool EnableTranslator, Translator Translator, bool RemoteMode, PKDataMethods PKDataMethod)
         {
-			if (PKDataMethod != PKDataMethods.GetSQLReady)
+			if (PKDataMethod != PKDataMethods.DBDriven)
 				return;
 
 			System.Data.IDbCommand Command;

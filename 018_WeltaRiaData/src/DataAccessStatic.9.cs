@@ -36,9 +36,9 @@ namespace WeltaRia.Data
         // for clear-text XML or Raptor DB packages. Any other method raises an error.
         if ((int) dataAccess.CurrentSchemaVersion >= 12)
         {
-          if (dataAccess.PKDataMethod == PKDataMethods.CLEAR_TEXT_XML)
+          if (dataAccess.PKDataMethod == PKDataMethods.DBDriven)
             window.Dimensions = dataAccess.GetWindowGroupDimensions(1);
-          else if (dataAccess.PKDataMethod == PKDataMethods.RAPTOR_DB)
+          else if (dataAccess.PKDataMethod == PKDataMethods.FromPK)
           {
             DataAccessStatic.LoadWindowGroupPKGeneratedQA(window);
           }
@@ -332,9 +332,9 @@ namespace WeltaRia.Data
             flag = true;
           }
           commandText += "(";
-          // Asking for ProductConfigurations.none also matches rows whose configuration is NULL,
-          // besides the numeric value of none in the IN list.
-          if (ProductConfigurations.Contains(WeltaRia.ProductConfigurations.none))
+          // Asking for ProductConfigurations.NotSpecified also matches rows whose configuration is NULL,
+          // besides the numeric value of NotSpecified in the IN list.
+          if (ProductConfigurations.Contains(WeltaRia.ProductConfigurations.NotSpecified))
             commandText += "ProductConfigurationID IS NULL OR ";
           bool boolean = false;
           commandText += "ProductConfigurationID IN (";

@@ -25,8 +25,8 @@ namespace WeltaRia.Data
             // The injected data method is chosen when an Inject.dat file is present directly in
             // basePath. Otherwise SQL CE is used.
             if (System.IO.File.Exists(basePath + "\\Inject.dat"))
-                return PKDataMethods.PKDataMethods_Injected;
-            return PKDataMethods.PKDataMethods_SQLCE;
+                return PKDataMethods.FromPK;
+            return PKDataMethods.DBDriven;
         }
 
         /// <summary>

@@ -184,7 +184,7 @@ namespace WeltaRia.Data
                 // The format is looked up for each group through the cache. It selects both the
                 // table, AttrPricing or AttrPricingN, and whether parameters are sent as Unicode
                 // or ANSI.
-                bool isUnicode = GetAttributeTableFormat(connection, AttributesTableType.Pricing, nPriceGroupNumber,schemaVersion,cache, cacheSettings) == AttributesTableFormat.Unicode;
+                bool isUnicode = GetAttributeTableFormat(connection, AttributesTableType.Pricing, nPriceGroupNumber,schemaVersion,cache, cacheSettings) == AttributesTableFormat.Internationalized;
 
                 using (IDbCommand attrCommand = connection.CreateCommand())
                 {

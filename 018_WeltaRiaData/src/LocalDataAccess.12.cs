@@ -768,7 +768,7 @@ namespace WeltaRia.Data
 
             // The non-short-circuit & evaluates both conditions; the group is read only for local
             // data on schema 63 or later.
-            if (ePKDataMethod == PKDataMethods.Local & m_eCurrentSchemaVersion >= DBSchemaVersions.SCHEMA_63)
+            if (ePKDataMethod == PKDataMethods.DBDriven & m_eCurrentSchemaVersion >= DBSchemaVersions.SCHEMA_63)
             {
                 StringBuilder SQL = null;
                 SQL = new StringBuilder();

@@ -30,7 +30,7 @@ namespace WeltaRia.Data
 
             AWindow window = (AWindow)windowObj;
             var allEntryDoorQuestionIDs = new System.Collections.Generic.HashSet<Guid>();
-            foreach (Question question in GetEntryDoorQuestions(windowObj, EntryDoorQuestionCategories.GlassDefinitionSize))
+            foreach (Question question in GetEntryDoorQuestions(windowObj, EntryDoorQuestionCategories.Glass))
             {
                 allEntryDoorQuestionIDs.Add(question.QuestionID);
             }

@@ -613,31 +613,31 @@ namespace WeltaRia.Data
             DataTable table = ReadTable("select standardid, quickcode, WSID from WindowsetStandards where quickcode = @QuickCode", "@QuickCode", code);
             if (table.Rows.Count > 0)
             {
-                qc = NewQuickCode(table, "QuickCode", "StandardID", "WSID", QuickCodeTypes.WindowStandards);
+                qc = NewQuickCode(table, "QuickCode", "StandardID", "WSID", QuickCodeTypes.WindowsetXML);
             }
             else if ((table = ReadTable("select standardid, quickcode, WSID, Height, Width, numberwide from WindowsetStandards2 where quickcode = @QuickCode", "@QuickCode", code)).Rows.Count > 0)
             {
-                qc = NewQuickCode(table, "QuickCode", "StandardID", "WSID", QuickCodeTypes.MiscItems);
+                qc = NewQuickCode(table, "QuickCode", "StandardID", "WSID", QuickCodeTypes.WindowSetNoXML);
                 qc.Height = Convert.ToSingle(table.Rows[0]["Height"]);
                 qc.Width = Convert.ToSingle(table.Rows[0]["Width"]);
                 qc.NumberWide = Convert.ToInt32(table.Rows[0]["NumberWide"]);
             }
             else if ((table = ReadTable("select id, code, stopatlayout, Windowsetid, numberwide from QuickCode where code = @QuickCode", "@QuickCode", code)).Rows.Count > 0)
             {
-                qc = NewQuickCode(table, "Code", "ID", "WindowSetID", QuickCodeTypes.UnconfiguredQuickCode);
+                qc = NewQuickCode(table, "Code", "ID", "WindowSetID", QuickCodeTypes.Normal);
                 qc.StopAtLayout = Convert.ToBoolean(table.Rows[0]["StopAtLayout"]);
                 qc.NumberWide = Convert.ToInt32(table.Rows[0]["NumberWide"]);
             }
             else if ((table = ReadTable("select id from FullyConfiguredQuickCodes where QuickCode = @QuickCode", "@QuickCode", code)).Rows.Count > 0)
             {
-                qc = NewQuickCode(table, null, "ID", null, QuickCodeTypes.FullyConfiguredQuickCode);
+                qc = NewQuickCode(table, null, "ID", null, QuickCodeTypes.FullyConfigured);
                 qc.Code = QuickCode;
             }
 
             if (qc != null)
             {
                 qc.BrandID = m_iCurrentBrandID;
-                if (qc.QuickCodeType != QuickCodeTypes.FullyConfiguredQuickCode && GetFilteredWindowSetIDs().Contains(qc.WSID))
+                if (qc.QuickCodeType != QuickCodeTypes.FullyConfigured && GetFilteredWindowSetIDs().Contains(qc.WSID))
                 {
                     qc = null;
                 }

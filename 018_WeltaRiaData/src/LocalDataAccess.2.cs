@@ -400,17 +400,17 @@ namespace WeltaRia.Data
                     if (filter.UseStandardInclusionsTable)
                         query = "select WindowSetIncluded as WSID from Inclusions where WindowSetID = " + filter.ExistingWSID;
                     else
-                        query = "select WindowSetIncluded as WSID from CustomInclusions where (location = " + Convert.ToInt32(CustomLocation.Upper) + " or location = " + (int)(CustomLocation.Both) + ") and WindowSetID = " + filter.ExistingWSID;
+                        query = "select WindowSetIncluded as WSID from CustomInclusions where (location = " + Convert.ToInt32(CustomLocation.Top) + " or location = " + (int)(CustomLocation.Both) + ") and WindowSetID = " + filter.ExistingWSID;
                 }
                 else if (filter.Side == MullingSides.Lower)
                 {
                     if (filter.UseStandardInclusionsTable)
                         query = "select WindowSetID as WSID from Inclusions where WindowSetIncluded = " + filter.ExistingWSID;
                     else
-                        query = "select WindowSetID as WSID from CustomInclusions where (location = " + Convert.ToInt32(CustomLocation.Upper) + " or location = " + (int)(CustomLocation.Both) + ") and WindowSetIncluded = " + filter.ExistingWSID;
+                        query = "select WindowSetID as WSID from CustomInclusions where (location = " + Convert.ToInt32(CustomLocation.Top) + " or location = " + (int)(CustomLocation.Both) + ") and WindowSetIncluded = " + filter.ExistingWSID;
                 }
                 else
-                    query = "select WindowSetIncluded as WSID from CustomInclusions where (location = " + Convert.ToInt32(CustomLocation.Lower) + " or location = " + (int)(CustomLocation.Both) + ") and WindowSetID = " + filter.ExistingWSID;
+                    query = "select WindowSetIncluded as WSID from CustomInclusions where (location = " + Convert.ToInt32(CustomLocation.Side) + " or location = " + (int)(CustomLocation.Both) + ") and WindowSetID = " + filter.ExistingWSID;
 
                 queries.Add(query);
             }

@@ -93,11 +93,11 @@ namespace WeltaRia.Data
                         object ProductConfigurationID = DBNull.Value, ShapeID = DBNull.Value, ProductTypeID = DBNull.Value;
                         object SeriesID = DBNull.Value, BaseProductTypeID = DBNull.Value, ObjectTypeID = DBNull.Value;
                         bool bFound = false;
-                        FacingTypes eFacing = FacingTypes.Unknown;
+                        FacingTypes eFacing = FacingTypes.NotSupported;
                         string cSQL;
                         bool bStackable = false, bKeepGrowVisible = false, allowCenterStack = false;
                         object chkStandard = DBNull.Value;    // can be null
-                        FlankerCallSizeAvailability eFlankerAvailability = FlankerCallSizeAvailability.NonFlankerSizeAvailable;
+                        FlankerCallSizeAvailability eFlankerAvailability = FlankerCallSizeAvailability.Available;
 
                         cSQL = "select Moniker, DISPNAME, NAME, TreeID, Facing, Stackable, KeepGrowVisible, CenterStack, MullsDefineStandard";
 
@@ -144,7 +144,7 @@ namespace WeltaRia.Data
                                     if (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_54)
                                     {
                                         // A NULL flanker availability keeps the default,
-                                        // NonFlankerSizeAvailable.
+                                        // Available.
                                         if (dr["FlankerCallSizeAvailability"] != DBNull.Value)
                                             eFlankerAvailability = (FlankerCallSizeAvailability)System.Convert.ToByte(dr["FlankerCallSizeAvailability"]);
                                     }
@@ -202,16 +202,16 @@ namespace WeltaRia.Data
                             }
 
                             oWS.Facing = eFacing;
-                            // An unknown facing is left for the layout engine to answer. Any
+                            // A facing that is not supported is left for the layout engine to answer. Any
                             // stored facing counts as answered by the user.
-                            oWS.FacingAnsweredBy = (eFacing == FacingTypes.Unknown) ? AnsweredBy.LayoutEngine : AnsweredBy.User;
+                            oWS.FacingAnsweredBy = (eFacing == FacingTypes.NotSupported) ? AnsweredBy.LayoutEngine : AnsweredBy.User;
 
                             oWS.Stackable = bStackable;
                             oWS.KeepGrowVisible = bKeepGrowVisible;
                             oWS.AllowCenterStack = allowCenterStack;
                             oWS.FlankerCallSizeAvailability = eFlankerAvailability;
 
-                            if (oWS.ObjectType == WindowObjectTypes.WindowSet)
+                            if (oWS.ObjectType == WindowObjectTypes.Normal)
                             {
                                 DataAccessStatic.SetWindowsetParentTreeInfo(oWS, m_ProviderType, this.m_eCurrentSchemaVersion, this.pplusConn);
 
@@ -226,7 +226,7 @@ namespace WeltaRia.Data
 
                             if ((m_oAppConfig != null && m_oAppConfig.UseProductGroupDates) && (m_eCurrentSchemaVersion >= DBSchemaVersions.Version_4))
                             {
-                                if (oWS.ObjectType == WindowObjectTypes.WindowSet)
+                                if (oWS.ObjectType == WindowObjectTypes.Normal)
                                 {
                                     cSQL = "select WID from WindowsToWindowSets where WSID = " + WSID.ToString();
 
@@ -249,9 +249,9 @@ namespace WeltaRia.Data
                             }
 
                             // Dimensions, layout questions and system settings come from the
-                            // database only in Database mode. PKDLL mode loads generated Q&A
+                            // database only in DBDriven mode. FromPK mode loads generated Q&A
                             // instead, and any other mode is an error.
-                            if (this.ePKDataMethod == PKDataMethods.Database)
+                            if (this.ePKDataMethod == PKDataMethods.DBDriven)
                             {
                                 //get the dimensions and add them to the set
                                 oWS.Dimensions = this.GetWindowSetDimensions(oWS.WSID);
@@ -259,7 +259,7 @@ namespace WeltaRia.Data
                                 oWS.LayoutQuestions = DataAccessStatic.GetWindowSetLayoutQuestions(oWS.WSID, m_eCurrentSchemaVersion, false, m_ProviderType, m_bEnableTranslator, m_oTranslator, pplusConn, m_oAppConfig);
                                 oWS.SystemSettings = GetWindowSetSystemSettings(WSID);
                             }
-                            else if (this.ePKDataMethod == PKDataMethods.PKDLL)
+                            else if (this.ePKDataMethod == PKDataMethods.FromPK)
                             {
                                 DataAccessStatic.LoadWindowsetPKGeneratedQA(oWS, m_oAppConfig);
                             }
@@ -272,7 +272,7 @@ namespace WeltaRia.Data
                             DataAccessStatic.MergeWithTemplateWindowSets(this.pplusConn, oWS, WSID, this.GetWindowSet, this);
 
                             //Get Standard/Manufacturer Options if good
-                            if (oWS.ObjectType == WindowObjectTypes.WindowSet)
+                            if (oWS.ObjectType == WindowObjectTypes.Normal)
                             {
                                 oWS.GrilleQuestionGroup = DataAccessStatic.GetGrilleQuestionGroupFull(this.pplusConn, false, m_eCurrentSchemaVersion, m_bEnableTranslator, m_oTranslator, ref m_oCachedGrilleGroup);
                             }
@@ -285,7 +285,7 @@ namespace WeltaRia.Data
 
                 // Client-specific changes run on every path, cached or not, and are never stored
                 // in the cache.
-                if ((oWS != null) && (oWS.ObjectType == WindowObjectTypes.WindowSet))
+                if ((oWS != null) && (oWS.ObjectType == WindowObjectTypes.Normal))
                 {
                     string cAltDescription = DataAccessStatic.GetWindowSetAltDescription(this.m_gClientID, WSID, new OnDemandConnection(pplusConn, false), m_eCurrentSchemaVersion, m_ProviderType, this.m_oCache, this.m_oCacheSettings);
                     if (cAltDescription != null)

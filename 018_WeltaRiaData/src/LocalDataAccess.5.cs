@@ -70,9 +70,9 @@ namespace WeltaRia.Data
 
         string sOrder = string.Empty;
 
-        // ByWidthNoRound adds no size ordering, so the row picked among several size matches
+        // NoRoundWidth adds no size ordering, so the row picked among several size matches
         // depends only on the date ordering added below.
-        if (RoundType != PricingReturnCodes.ByWidthNoRound)
+        if (RoundType != PricingReturnCodes.NoRoundWidth)
         {
           sOrder = ByHeight ? "Height,Width" : "Width,Height";
         }
@@ -390,7 +390,7 @@ namespace WeltaRia.Data
             cmd.Parameters.Add(DBFactory.GetParameter(m_ProviderType, "@Height", Height));
           }
 
-          // Unlike pricing, attributes always order by size, even for ByWidthNoRound.
+          // Unlike pricing, attributes always order by size, even for NoRoundWidth.
           string sOrder = ByHeight ? "Height,Width" : "Width,Height";
 
           if ((int)m_eCurrentSchemaVersion >= 27)

@@ -82,7 +82,7 @@ namespace WeltaRia.Data
                 {
                     // Two sources are supported: window rows read from the database, or a template
                     // addressed only by WID. Any other method value throws.
-                    if (ePKDataMethod == PKDataMethods.Database)
+                    if (ePKDataMethod == PKDataMethods.DBDriven)
                     {
                         string cmd1String = "select Moniker, WrapID";
                         // ObjectTypeID is selected only from schema version6 on, because older
@@ -147,7 +147,7 @@ namespace WeltaRia.Data
                             }
                         }
                     }
-                    else if (ePKDataMethod == PKDataMethods.PackageKiteObject)
+                    else if (ePKDataMethod == PKDataMethods.FromPK)
                     {
                         // In the template path the moniker is built from the WID alone, so no row
                         // is read from the windows table.
@@ -170,7 +170,7 @@ namespace WeltaRia.Data
 
                     // Standards are reloaded only for top-level windows. Sub-units and other
                     // object types keep whatever standards they already carry.
-                    if (!((AWindow)ClassByteArray).IsSubUnit && ClassByteArray.ObjectType == WindowObjectTypes.Window)
+                    if (!((AWindow)ClassByteArray).IsSubUnit && ClassByteArray.ObjectType == WindowObjectTypes.Normal)
                     {
                         //reload the standards from the database 
                         //Restricted to the specified product configuration
@@ -198,7 +198,7 @@ namespace WeltaRia.Data
                     }
 
                     //Load the Grille Question Group
-                    if (ClassByteArray.ObjectType == WindowObjectTypes.Window)
+                    if (ClassByteArray.ObjectType == WindowObjectTypes.Normal)
                     {
                         // The grille question group is shared through m_oCachedGrilleGroup, passed
                         // by ref so the helper can fill it once and reuse it on later calls.
@@ -206,7 +206,7 @@ namespace WeltaRia.Data
                     }
                     
                     //Load grilles and grille patterns that are not really in use
-                    if (ClassByteArray.ObjectType != WindowObjectTypes.Widget)
+                    if (ClassByteArray.ObjectType != WindowObjectTypes.SubUnitTemplate)
                     {
                         // Widgets get no grille applications or patterns. Every other object type
                         // loads both lists for the current WSID.
@@ -217,7 +217,7 @@ namespace WeltaRia.Data
                     // InitializeWindow must run before the Clone calls below, because the cached
                     // copy has to be a fully drawn window.
                     ClassByteArray.InitializeWindow(); //this calls the DrawBase() function, which is needed so that we can Clone it and save to the cache
-                    if (ClassByteArray.ObjectType == WindowObjectTypes.Window)
+                    if (ClassByteArray.ObjectType == WindowObjectTypes.Normal)
                     {
                         // Product groups are loaded after InitializeWindow. TrackQuestionChange
                         // must come last, so that nothing done during loading counts as a user
@@ -614,17 +614,17 @@ namespace WeltaRia.Data
                                 returnMull.WSID = WSID;
 
                                 // Answers must be loaded before the defaults below, because
-                                // Standard mulls take their first answer as the default.
+                                // multi-choice mulls take their first answer as the default.
                                 LoadMullAnswers(returnMull, WSID, Orientation, useProductGroupDates, pgKey);
                                 
 
                                 //We've loaded the orientation set for default 
-                                if (returnMull.QuestionType == MullQuestionTypes.Dynamic)
+                                if (returnMull.QuestionType == MullQuestionTypes.FreeNumeric)
                                 {
                                     //sets the string type box like 25.125
                                     returnMull.Value = returnMull.MinValue;
                                 }
-                                else if (returnMull.QuestionType == MullQuestionTypes.Standard)
+                                else if (returnMull.QuestionType == MullQuestionTypes.MultiChoiceNumeric)
                                 {
                                     //IMPORTANT: gets the FIRST discrete value
                                     if (returnMull.Answers.Count > 0)
@@ -633,8 +633,8 @@ namespace WeltaRia.Data
                                         returnMull.MullValueAnsweredBy = AnsweredBy.User;
                                     }
 
-                                    // With no answers, a vertical Standard mull falls back to
-                                    // CurrentRow if ShowAlignedWithMull is set, and throws
+                                    // With no answers, a vertical multi-choice mull falls back to
+                                    // AlignedWith if ShowAlignedWithMull is set, and throws
                                     // otherwise. A horizontal one is left without a value.
                                     if (Orientation == MullOrientations.Vertical)
                                     {
@@ -644,7 +644,7 @@ namespace WeltaRia.Data
                                         }
                                         else if (m_oAppConfig.ShowAlignedWithMull)
                                         {
-                                            returnMull.MullType = MullTypes.CurrentRow;
+                                            returnMull.MullType = MullTypes.AlignedWith;
                                             returnMull.MullTypeAnsweredBy = AnsweredBy.User;
                                         }
                                         else

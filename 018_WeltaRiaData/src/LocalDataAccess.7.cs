@@ -58,7 +58,7 @@ namespace WeltaRia.Data
 				// them, and reloading them would replace its answers.
 				if (!bUsingCachedData)
 				{
-					if (ePKDataMethod == PKDataMethods.USE_DB)
+					if (ePKDataMethod == PKDataMethods.DBDriven)
 					{
 						// The per-wrap question cache is created on first use. It lives on this
 						// instance, so a WrapID is read from the database once until the cache is
@@ -79,13 +79,13 @@ namespace WeltaRia.Data
 						// with the same WrapID.
 						oMullWindowGroup.WrappingDLL.QuestionGroups = (QuestionGroupList)listWrapQAs.Clone();
 					}
-					else if (ePKDataMethod == PKDataMethods.USE_XML)
+					else if (ePKDataMethod == PKDataMethods.FromPK)
 					{
 						DataAccessStatic.LoadWrappingPKGeneratedQA(oMullWindowGroup.WrappingDLL, m_oAppConfig);
 					}
 					else
 					{
-						// Any data method other than USE_DB or USE_XML has no loader, so this
+						// Any data method other than DBDriven or FromPK has no loader, so this
 						// fails instead of returning a group with no questions.
 						throw new Exception("ERROR - no DB method? " + ePKDataMethod.ToString());
 					}
@@ -451,8 +451,8 @@ namespace WeltaRia.Data
 					string szBasePType = ((int)BasePType).ToString();
 					string szAnySeries = ((int)ProductSeries.AnySeries).ToString();
 					string szAnyPType = ((int)ProductTypes.AnyProductType).ToString();
-					string szAnyShape = ((int)WindowTypes.AnyWindow).ToString();
-					string szAnyPConf = ((int)ProductConfigurations.AnyConfiguration).ToString();
+					string szAnyShape = ((int)WindowTypes.NotSet).ToString();
+					string szAnyPConf = ((int)ProductConfigurations.NotSpecified).ToString();
 
 					// Each filter matches either its exact value or its "any" value. Rows for both
 					// come back together, and the caller must choose which one applies.
@@ -702,8 +702,8 @@ namespace WeltaRia.Data
 					string szBasePType = ((int)BasePType).ToString();
 					string szAnySeries = ((int)ProductSeries.AnySeries).ToString();
 					string szAnyPType = ((int)ProductTypes.AnyProductType).ToString();
-					string szAnyShape = ((int)WindowTypes.AnyWindow).ToString();
-					string szAnyPConf = ((int)ProductConfigurations.AnyConfiguration).ToString();
+					string szAnyShape = ((int)WindowTypes.NotSet).ToString();
+					string szAnyPConf = ((int)ProductConfigurations.NotSpecified).ToString();
 
 					string szSQL = @"SELECT dof.*, doft.BackendName " +
 						@"FROM DrawingOffsets as dof " +

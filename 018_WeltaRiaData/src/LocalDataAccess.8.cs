@@ -122,7 +122,7 @@ namespace WeltaRia.Data
 							oSL.Width = Convert.ToSingle(dblvar);
 							oSL.ID = new System.Guid(myReader["StandardID"].ToString());
 							oSL.Name = (string)myReader["Name"];
-							oSL.standardType = StandardTypes.WindowSetStandard;
+							oSL.standardType = StandardTypes.WindowBased;
 							oSL.HashCode = Convert.ToInt32(myReader["HashValue"]);
 
 							// NumberWide is read before visibility, so a failure on NumberWide
@@ -211,12 +211,12 @@ namespace WeltaRia.Data
 								oSL.Width = System.Convert.ToSingle (dblvar);
 								oSL.ID = new System.Guid(myReader2["StandardID"].ToString());
 								oSL.Name = (string)myReader2["Name"];
-								oSL.standardType = StandardTypes.StandardSet;
+								oSL.standardType = StandardTypes.DimensionBased;
 								oSL.HashCode = Convert.ToInt32(myReader2["HashCode"]);
 								oSL.NumberWide=Convert.ToInt32(myReader2["NumberWide"]);
 								// Set standards from windowsetstandards2 are always listed as
-								// visible and are tagged StandardSet, which tells them apart from
-								// WindowSetStandard entries with the same fields.
+								// visible and are tagged DimensionBased, which tells them apart from
+								// WindowBased entries with the same fields.
 								oSL.Visible = true;
                                 SL.Add(oSL);
 							}
@@ -488,7 +488,7 @@ namespace WeltaRia.Data
 								tmp.Width = Convert.ToSingle(dblvar);
 								tmp.ID = new System.Guid(drow["StandardID"].ToString());
 								tmp.Name = (string)drow["Name"];
-								tmp.standardType = StandardTypes.StandardSet;
+								tmp.standardType = StandardTypes.DimensionBased;
 								tmp.HashCode = Convert.ToInt32(drow["HashCode"]);
 								tmp.NumberWide=Convert.ToInt32(drow["NumberWide"]);
 								tmp.Visible = true;
@@ -534,7 +534,7 @@ namespace WeltaRia.Data
 								tmp.Width = Convert.ToSingle(dblvar);
 								tmp.ID = new System.Guid(drow["StandardID"].ToString());
 								tmp.Name = (string)drow["Name"];
-								tmp.standardType = StandardTypes.WindowSetStandard;
+								tmp.standardType = StandardTypes.WindowBased;
 								tmp.HashCode = Convert.ToInt32(drow["hashvalue"]);
 								tmp.NumberWide=Convert.ToInt32(drow["NumberWide"]);
 								tmp.Visible = true;

@@ -185,11 +185,11 @@ namespace WeltaRia.Data
       Question question;
       Answer answer;
 
-      // A question that is hidden still counts when common logic marks it Relevant. The answer
+      // A question that is hidden still counts when common logic marks it AlwaysDisplay. The answer
       // itself must be visible.
       if (questionGroupList != null && this.FindInList(questionGroupList, out group, out question, out answer))
       {
-        if (question.Visible || question.CommonLogicValue == CommonLogicValues.Relevant)
+        if (question.Visible || question.CommonLogicValue == CommonLogicValues.AlwaysDisplay)
         {
           if (answer.Visible)
           {
@@ -208,7 +208,7 @@ namespace WeltaRia.Data
 
       if (questionList != null && this.FindInList(questionList, out question, out answer))
       {
-        if (question.Visible || question.CommonLogicValue == CommonLogicValues.Relevant)
+        if (question.Visible || question.CommonLogicValue == CommonLogicValues.AlwaysDisplay)
         {
           if (answer.Visible)
           {
@@ -228,7 +228,7 @@ namespace WeltaRia.Data
 
       if (questionGroupList != null && this.FindInList(questionGroupList, out group, out question, out answer))
       {
-        if (question.Visible || question.CommonLogicValue == CommonLogicValues.Relevant)
+        if (question.Visible || question.CommonLogicValue == CommonLogicValues.AlwaysDisplay)
         {
           // The answer must be the same instance found in the list, not an equal one.
           if (question.CurrentAnswer == answer)
@@ -248,7 +248,7 @@ namespace WeltaRia.Data
 
       if (questionList != null && this.FindInList(questionList, out question, out answer))
       {
-        if (question.Visible || question.CommonLogicValue == CommonLogicValues.Relevant)
+        if (question.Visible || question.CommonLogicValue == CommonLogicValues.AlwaysDisplay)
         {
           if (question.CurrentAnswer == answer)
           {

@@ -436,7 +436,7 @@ namespace WeltaRia.Data
                             s.HashCode = Convert.ToInt32(rd["hashcode"]);
                             // Standards from windowsetstandards2 are marked as stack standards.
                             // The ones from windowsetstandards leave standardType at its default.
-                            s.standardType = StandardTypes.Stack;
+                            s.standardType = StandardTypes.DimensionBased;
                             s.NumberWide = Convert.ToInt32(rd["numberwide"]);
                             s.Visible = true;
                         }

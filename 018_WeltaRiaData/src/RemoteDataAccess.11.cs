@@ -693,7 +693,7 @@ namespace WeltaRia.Data
                 //retrieve attributes
                 if (!bHasPKCache)
                 {
-                    if (ePKDataMethod == PKDataMethods.DBRetrieved)
+                    if (ePKDataMethod == PKDataMethods.DBDriven)
                     {
                         // The per-WrapID question cache is created lazily, under the same lock as
                         // its reads and writes.
@@ -712,13 +712,13 @@ namespace WeltaRia.Data
                         oMWG.WrappingDLL.QuestionGroups = (QuestionGroupList) vResults.Clone();
 
                     }
-                    else if (ePKDataMethod == PKDataMethods.FullyPKGenerated)
+                    else if (ePKDataMethod == PKDataMethods.FromPK)
                     {
                         DataAccessStatic.LoadWrappingPKGeneratedQA(oMWG.WrappingDLL, this.m_oAppConfig);
                     }
                     else
                     {
-                        // Any data method other than DBRetrieved or FullyPKGenerated is rejected,
+                        // Any data method other than DBDriven or FromPK is rejected,
                         // and no group is returned.
                         throw new Exception("ERROR - no DB method? " + ePKDataMethod.ToString());
                     } // end of attributes retrieval

@@ -47,7 +47,7 @@ namespace WeltaRia.Data
 
 			// The main-glass question IDs set which of the window's questions form the key and the
 			// query.
-			foreach(Question item in (ZALDETIAArrayList3) this.GetEntryDoorQuestions(Window, EntryDoorQuestionCategories.MainGlass))
+			foreach(Question item in (ZALDETIAArrayList3) this.GetEntryDoorQuestions(Window, EntryDoorQuestionCategories.Glass))
 			{
 				oQuestionIDs.Add(item.QuestionID);
 			}

@@ -60,7 +60,7 @@ namespace WeltaRia.Data
                             qc = new QuickCode();
                             qc.Code = Convert.ToString(sdrReader["QuickCode"]);
                             if (sdrReader["StandardID"] != System.DBNull.Value) qc.ID = (Guid)sdrReader["StandardID"];
-                            qc.QuickCodeType = QuickCodeTypes.WindowStandards;
+                            qc.QuickCodeType = QuickCodeTypes.WindowsetXML;
                             qc.StopAtLayout = false;
                             qc.WSID = Convert.ToInt32(sdrReader["WSID"]);
                         }
@@ -93,7 +93,7 @@ namespace WeltaRia.Data
                                 qc = new QuickCode();
                                 qc.Code = Convert.ToString(sdrReader1["QuickCode"]);
                                 if (sdrReader1["StandardID"] != System.DBNull.Value) qc.ID = (Guid)sdrReader1["StandardID"];
-                                qc.QuickCodeType = QuickCodeTypes.MiscItems;
+                                qc.QuickCodeType = QuickCodeTypes.WindowSetNoXML;
                                 qc.StopAtLayout = false;
                                 qc.WSID = Convert.ToInt32(sdrReader1["WSID"]);
                                 qc.Height = Convert.ToSingle(sdrReader1["Height"]);
@@ -131,7 +131,7 @@ namespace WeltaRia.Data
                                 qc = new QuickCode();
                                 qc.Code = Convert.ToString(sdrReader2["Code"]);
                                 if (sdrReader2["ID"] != System.DBNull.Value) qc.ID = (Guid)sdrReader2["ID"];
-                                qc.QuickCodeType = QuickCodeTypes.UnconfiguredQuickCode;
+                                qc.QuickCodeType = QuickCodeTypes.Normal;
                                 qc.StopAtLayout = Convert.ToBoolean(sdrReader2["StopAtLayout"]);
                                 // This table names the window set column WindowSetID rather than
                                 // WSID, but it fills the same qc.WSID.
@@ -170,7 +170,7 @@ namespace WeltaRia.Data
                                 // the caller's input and WSID keeps its default.
                                 qc.Code = QuickCode;
                                 if (sdrReader3["ID"] != System.DBNull.Value) qc.ID = (Guid)sdrReader3["ID"];
-                                qc.QuickCodeType = QuickCodeTypes.FullyConfiguredQuickCode;
+                                qc.QuickCodeType = QuickCodeTypes.FullyConfigured;
                                 qc.StopAtLayout = false;
                             }
                             // always close the reader
@@ -187,7 +187,7 @@ namespace WeltaRia.Data
                 }
 
                 //check if it is filtered (big filtering process). If filtered, then return null
-                if (qc != null && qc.QuickCodeType != QuickCodeTypes.FullyConfiguredQuickCode && GetFilteredWindowSetIDs().Contains(qc.WSID))
+                if (qc != null && qc.QuickCodeType != QuickCodeTypes.FullyConfigured && GetFilteredWindowSetIDs().Contains(qc.WSID))
                 {
                     qc = null;
                 }
@@ -401,7 +401,7 @@ namespace WeltaRia.Data
                                     s.Width = (float)d;
                                     s.ID = (Guid)d1["StandardID"];
                                     s.Name = (string)d1["Name"];
-                                    s.standardType = StandardTypes.WindowSetStandards;
+                                    s.standardType = StandardTypes.WindowBased;
 
                                     // If NumberWide cannot be read as an int, the catch forces
                                     // Visible to true and VisibleInConfigurator is never checked
@@ -479,7 +479,7 @@ namespace WeltaRia.Data
                                         s.Width = (float)d;
                                         s.ID = (Guid)d1["StandardID"];
                                         s.Name = (string)d1["Name"];
-                                        s.standardType = StandardTypes.GroupStandards;
+                                        s.standardType = StandardTypes.DimensionBased;
                                         // Group standards have no visibility column here, so they
                                         // are always visible.
                                         s.Visible = true;
@@ -586,7 +586,7 @@ namespace WeltaRia.Data
                         s.Width = (float)d;
                         s.ID = (Guid)d1["StandardID"];
                         s.Name = (string)d1["Name"];
-                        s.standardType = StandardTypes.WindowSetStandards;
+                        s.standardType = StandardTypes.WindowBased;
                         s.Visible = true;
 
                         s.HashCode = Convert.ToInt32(d1["HashValue"]);
@@ -712,7 +712,7 @@ namespace WeltaRia.Data
                             }
                             if (reader["StandardID"] != System.DBNull.Value) s.ID = (Guid)reader["StandardID"];
                             if (reader["Name"] != DBNull.Value) s.Name = (string)reader["Name"];
-                            s.standardType = StandardTypes.WindowSetStandards;
+                            s.standardType = StandardTypes.WindowBased;
                             s.Visible = true;
                             s.HashCode = Convert.ToInt32(reader["HashValue"]);
                             //this is for the querying which includes a grouping

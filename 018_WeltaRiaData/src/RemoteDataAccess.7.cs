@@ -365,7 +365,7 @@ namespace WeltaRia.Data
                     if (filter.UseStandardInclusionsTable)
                         subQuery = "select WindowSetIncluded as WSID from Inclusions where WindowSetID = " + filter.ExistingWSID;
                     else
-                        subQuery = "select WindowSetIncluded as WSID from CustomInclusions where (location = " + Convert.ToInt32(CustomLocation.Side1) + " or location = " + Convert.ToInt32(CustomLocation.Both) + ") and WindowSetID = " + filter.ExistingWSID;
+                        subQuery = "select WindowSetIncluded as WSID from CustomInclusions where (location = " + Convert.ToInt32(CustomLocation.Top) + " or location = " + Convert.ToInt32(CustomLocation.Both) + ") and WindowSetID = " + filter.ExistingWSID;
                 }
                 else if (filter.Side == MullingSides.Upper)
                 {
@@ -373,12 +373,12 @@ namespace WeltaRia.Data
                     if (filter.UseStandardInclusionsTable)
                         subQuery = "select WindowSetID as WSID from Inclusions where WindowSetIncluded = " + filter.ExistingWSID;
                     else
-                        subQuery = "select WindowSetID as WSID from CustomInclusions where (location = " + Convert.ToInt32(CustomLocation.Side1) + " or location = " + Convert.ToInt32(CustomLocation.Both) + ") and WindowSetIncluded = " + filter.ExistingWSID;
+                        subQuery = "select WindowSetID as WSID from CustomInclusions where (location = " + Convert.ToInt32(CustomLocation.Top) + " or location = " + Convert.ToInt32(CustomLocation.Both) + ") and WindowSetIncluded = " + filter.ExistingWSID;
                 }
                 else
                 {
                     // This is a custom addition
-                    subQuery = "select WindowSetIncluded as WSID from CustomInclusions where (location = " + Convert.ToInt32(CustomLocation.Side2) + " or location = " + Convert.ToInt32(CustomLocation.Both) + ") and WindowSetID = " + filter.ExistingWSID;
+                    subQuery = "select WindowSetIncluded as WSID from CustomInclusions where (location = " + Convert.ToInt32(CustomLocation.Side) + " or location = " + Convert.ToInt32(CustomLocation.Both) + ") and WindowSetID = " + filter.ExistingWSID;
                 }
 
                 subQueries.Add(subQuery);

@@ -86,7 +86,7 @@ namespace WeltaRia.Data
           // helper below must finish using it inside the block.
           using (pplusConn = GetSQLConnection())
           {
-            if (ePKDataMethod == PKDataMethods.tSQLHelperFunctions)
+            if (ePKDataMethod == PKDataMethods.DBDriven)
             {
               if (m_eCurrentSchemaVersion >= DBSchemaVersions.Beta4)
               {
@@ -176,7 +176,7 @@ namespace WeltaRia.Data
               oWindow.Dimensions = GetWindowDimensions(oWindow.WID, m_iWSID, pplusConn);
               oWindow.SystemSettings = GetWindowSystemSettings(WID, pplusConn);
             }
-            else if (ePKDataMethod == PKDataMethods.DLLBusinessLogic)
+            else if (ePKDataMethod == PKDataMethods.FromPK)
             {
               string sMoniker = "com.asicode://paradigmplus//Window//" + WID.ToString();
               oWindow = (AWindow)GetWindowClass(WID, sMoniker);
@@ -224,7 +224,7 @@ namespace WeltaRia.Data
             }
 
             // Unit subwindows never receive grille apps or grille patterns.
-            if (oWindow.ObjectType != WindowObjectTypes.UnitSubwindow)
+            if (oWindow.ObjectType != WindowObjectTypes.SubUnitTemplate)
             {
               // Grille Apps/Patterns
               oWindow.AllGrilleApps = DataAccessStatic.GetWindowGrilleApps(
@@ -688,7 +688,7 @@ namespace WeltaRia.Data
                   // it was just placed right in the middle of other code.)
                 }
 
-                if (ePKDataMethod == PKDataMethods.tSQLHelperFunctions)
+                if (ePKDataMethod == PKDataMethods.DBDriven)
                 {
                   // Dimension Stuff
                   oWindowSet.Dimensions = GetWindowSetDimensions(oWindowSet.WSID, pplusConn);
@@ -698,7 +698,7 @@ namespace WeltaRia.Data
                   // System setting stuff
                   oWindowSet.SystemSettings = GetWindowSetSystemSettings(WSID, pplusConn);
                 }
-                else if (ePKDataMethod == PKDataMethods.DLLBusinessLogic)
+                else if (ePKDataMethod == PKDataMethods.FromPK)
                 {
                   DataAccessStatic.LoadWindowsetPKGeneratedQA(oWindowSet, m_oAppConfig);
                 }

@@ -666,12 +666,12 @@ namespace WeltaRia.Data
 
                                 LoadMullAnswers(oMullInCache, WSID, eOrientation, bUseProductGroupDates, oProductGroupKey);
 
-                                if (oMullInCache.QuestionType == MullQuestionTypes.Numeric)
+                                if (oMullInCache.QuestionType == MullQuestionTypes.FreeNumeric)
                                 {
                                     // A numeric mull starts at its minimum value.
                                     oMullInCache.Value = oMullInCache.MinValue;
                                 }
-                                else if (oMullInCache.QuestionType == MullQuestionTypes.Options)
+                                else if (oMullInCache.QuestionType == MullQuestionTypes.MultiChoiceNumeric)
                                 {
                                     if (oMullInCache.Answers.Count > 0)
                                     {
@@ -688,7 +688,7 @@ namespace WeltaRia.Data
                                         // VMull, no answers
                                         if (m_oAppConfig.ShowAlignedWithMull)
                                         {
-                                            oMullInCache.MullType = MullTypes.Height;
+                                            oMullInCache.MullType = MullTypes.AlignedWith;
                                             oMullInCache.MullTypeAnsweredBy = AnsweredBy.SpecSource;
                                             oMullInCache.AnsweredBy = AnsweredBy.SpecSource;
                                         }

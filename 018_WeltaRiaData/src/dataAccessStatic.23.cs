@@ -160,7 +160,7 @@ namespace WeltaRia.Data
         {
             var attrFormats = new Dictionary<int, AttributesTableFormat>();
             // Before schema 103 there is no format column and the dictionary stays empty. Callers
-            // then fall back to Pivot for every group.
+            // then fall back to Original for every group.
             if (schemaVersion >= DBSchemaVersions._103_AttributesTableFormatField)
             {
                 string sql = string.Empty;
@@ -183,7 +183,7 @@ namespace WeltaRia.Data
                             while (reader.Read())
                             {
                                 var groupId = Convert.ToInt32(reader["GroupID"]);
-                                AttributesTableFormat atf = AttributesTableFormat.Pivot; // Default to pivot format for backwards compatibility
+                                AttributesTableFormat atf = AttributesTableFormat.Original; // Default to pivot format for backwards compatibility
                                 if (reader["AttributesFormat"] != DBNull.Value)
                                 {
                                     atf = (AttributesTableFormat)Convert.ToInt32(reader["AttributesFormat"]);
@@ -215,10 +215,10 @@ namespace WeltaRia.Data
             DataAccessCacheTimeToLiveSettings cacheSettings)
         {
             AttributesTableFormat atf;
-            // An unknown group, an older schema or an unsupported table type all resolve to Pivot.
+            // An unknown group, an older schema or an unsupported table type all resolve to Original.
             if (!GetAttributeTableFormats(connection, attributesTableType, schemaVersion, cache, cacheSettings).TryGetValue(groupId, out atf))
             {
-                atf = AttributesTableFormat.Pivot;
+                atf = AttributesTableFormat.Original;
             }
             return atf;
         }
@@ -290,14 +290,14 @@ namespace WeltaRia.Data
                 // means the most recent row dated on or before effectiveDate wins, and undated
                 // rows count as always in effect.
                 if (schemaVersion >= DBSchemaVersions._2_EffectiveDating &&
-                    atf == AttributesTableFormat.Pivot)
+                    atf == AttributesTableFormat.Original)
                 {
                     sql += " AND (EffectiveDate <= @effectiveDate or EffectiveDate is null) ";
                     sql += " ORDER BY EffectiveDate DESC";
                 }
 
                 string tableName;
-                if (atf == AttributesTableFormat.Normalized)
+                if (atf == AttributesTableFormat.Internationalized)
                     tableName = "AttributesN";
                 else
                     tableName = "Attributes";
@@ -311,7 +311,7 @@ namespace WeltaRia.Data
 
                 DBFactory.AddParameterInt32(cmd, "@groupId", groupId);
 
-                if (atf == AttributesTableFormat.Normalized)
+                if (atf == AttributesTableFormat.Internationalized)
                 {
                     // Hard-code the typecast so the calling layer does not have to know whether AttributesN is using VarChar or NVarChar
                     DBFactory.AddParameterUnicodeString(cmd, "@attr1", attr1 ?? string.Empty, 254, false);
@@ -436,8 +436,8 @@ namespace WeltaRia.Data
                 // dimensions. A hidden or unanswered dimension means no slab can be chosen.
                 if (parameters.GroupSizeType == EntryDoorGroupSizeType.CallSize)
                 {
-                    var widthDimension = unit.Dimensions.FindByType(MeasurementTypes.MT_CallWidth);
-                    var heightDimension = unit.Dimensions.FindByType(MeasurementTypes.MT_CallHeight);
+                    var widthDimension = unit.Dimensions.FindByType(MeasurementTypes.CalloutWidth);
+                    var heightDimension = unit.Dimensions.FindByType(MeasurementTypes.CalloutHeight);
 
                     if (widthDimension == null || !widthDimension.Visible || widthDimension.CurrentAnswer == null ||
                         heightDimension == null || !heightDimension.Visible || heightDimension.CurrentAnswer == null)
@@ -445,8 +445,8 @@ namespace WeltaRia.Data
                         return null;
                     }
 
-                    parameters.CallWidth = unit.GetCallSizeAnswer(MeasurementTypes.MT_CallWidth, widthDimension.CurrentAnswerBackendName);
-                    parameters.CallHeight = unit.GetCallSizeAnswer(MeasurementTypes.MT_CallHeight, heightDimension.CurrentAnswerBackendName);
+                    parameters.CallWidth = unit.GetCallSizeAnswer(MeasurementTypes.CalloutWidth, widthDimension.CurrentAnswerBackendName);
+                    parameters.CallHeight = unit.GetCallSizeAnswer(MeasurementTypes.CalloutHeight, heightDimension.CurrentAnswerBackendName);
                 }
             }
 

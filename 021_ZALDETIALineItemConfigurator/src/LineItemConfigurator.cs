@@ -61,7 +61,7 @@ namespace ZALDETIA.LineItemConfigurator {
     private string leadTimeValue;
     private bool m_DisallowNegativeQuantity = false;
     private bool m_bAllowNegativePrices = false;
-    private LocalDataAccessTypes eLocalDataAccessType = LocalDataAccessTypes.eDALDefault;
+    private LocalDataAccessTypes eLocalDataAccessType = LocalDataAccessTypes.Access;
     private bool m_bHideProductCode = false;
     private string m_sDefaultDiscountToApply = string.Empty;
 
@@ -537,7 +537,7 @@ namespace ZALDETIA.LineItemConfigurator {
 
     public ConfiguratorReturnCode ReturnCode
     {
-      get { return ConfiguratorReturnCode.Success; }
+      get { return ConfiguratorReturnCode.Normal; }
     }
 
     public string ReturnCodeSupplement

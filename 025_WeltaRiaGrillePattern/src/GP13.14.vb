@@ -18,20 +18,20 @@ Partial Public Class GP13
         Dim oSegments(1) As ISegment
 
         'Route got twisted up so do connection same
-        If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment Then
+        If oCompSeg1.Seg.SegmentType = SegmentTypes.Line Then
             ' Fill the typed field that matches Seg's kind, because the offset code below reads
             ' LineSeg or RadSeg rather than Seg.
             oCompSeg1.LineSeg = oCompSeg1.Seg
-        ElseIf oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+        ElseIf oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Then
             oCompSeg1.RadSeg = oCompSeg1.Seg
         End If
-        If oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+        If oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
             oCompSeg2.LineSeg = oCompSeg2.Seg
-        ElseIf oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+        ElseIf oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
             oCompSeg2.RadSeg = oCompSeg2.Seg
         End If
 
-        If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment Then
+        If oCompSeg1.Seg.SegmentType = SegmentTypes.Line Then
             oLines(0) = OffsetLine(oCompSeg1.LineSeg, -CompOffset1)
             oSegments(0) = New LineSegment(oLines(0).StartX, oLines(0).StartY, oLines(0).EndX, oLines(0).EndY)
         Else
@@ -45,7 +45,7 @@ Partial Public Class GP13
             oSegments(0) = New RadiusSegment(oRads(0).Radius, oRads(0).CenterX, oRads(0).CenterY, oRads(0).StartAngle, oRads(0).EndAngle)
         End If
 
-        If oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+        If oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
             oLines(1) = OffsetLine(oCompSeg2.LineSeg, -CompOffset2)
             oSegments(1) = New LineSegment(oLines(1).StartX, oLines(1).StartY, oLines(1).EndX, oLines(1).EndY)
         Else
@@ -59,11 +59,11 @@ Partial Public Class GP13
         Fillet(oSegments(0), oSegments(1))
 
         ' After filleting, a first line ends at the joint and a second line starts at it.
-        If oSegments(0).SegmentType = SegmentTypes.LineSegment Then
+        If oSegments(0).SegmentType = SegmentTypes.Line Then
             Dim line1 As LineSegment = oSegments(0)
             oPt.X = line1.EndX
             oPt.Y = line1.EndY
-        ElseIf oSegments(1).SegmentType = SegmentTypes.LineSegment Then
+        ElseIf oSegments(1).SegmentType = SegmentTypes.Line Then
             Dim line2 As LineSegment = oSegments(1)
             oPt.X = line2.StartX
             oPt.Y = line2.StartY
@@ -147,7 +147,7 @@ Partial Public Class GP13
     ''' </summary>
     Private Function Fillet(ByRef ISeg1 As ISegment, ByRef ISeg2 As ISegment, Optional ByVal InDirectionOfLine As Boolean = False) As Boolean
         If Not ISeg1 Is Nothing And Not ISeg2 Is Nothing Then
-            If ISeg1.SegmentType = SegmentTypes.LineSegment And ISeg2.SegmentType = SegmentTypes.LineSegment Then
+            If ISeg1.SegmentType = SegmentTypes.Line And ISeg2.SegmentType = SegmentTypes.Line Then
                 Dim oLineSeg1 As LineSegment = ISeg1
                 Dim oLineSeg2 As LineSegment = ISeg2
                 Dim XCoord, YCoord As Double
@@ -157,8 +157,8 @@ Partial Public Class GP13
                     oLineSeg2.StartX = XCoord
                     oLineSeg2.StartY = YCoord
                 End If
-            ElseIf ISeg1.SegmentType = SegmentTypes.LineSegment And ISeg2.SegmentType = SegmentTypes.RadiusSegment Or ISeg1.SegmentType = SegmentTypes.RadiusSegment And ISeg2.SegmentType = SegmentTypes.LineSegment Then
-                If ISeg1.SegmentType = SegmentTypes.LineSegment Then
+            ElseIf ISeg1.SegmentType = SegmentTypes.Line And ISeg2.SegmentType = SegmentTypes.Radius Or ISeg1.SegmentType = SegmentTypes.Radius And ISeg2.SegmentType = SegmentTypes.Line Then
+                If ISeg1.SegmentType = SegmentTypes.Line Then
                     GetLineRadiusConnection(CType(ISeg1, LineSegment), CType(ISeg2, RadiusSegment), InDirectionOfLine)
                 Else
                     Dim oLineSeg2 As LineSegment = ISeg2
@@ -488,13 +488,13 @@ Partial Public Class GP13
             Else
                 oSeg = oSegs(i + 1)
             End If
-            If oSegs(i).Seg.SegmentType = SegmentTypes.LineSegment And oSeg.Seg.SegmentType = SegmentTypes.RadiusSegment Or _
-            oSegs(i).Seg.SegmentType = SegmentTypes.RadiusSegment And oSeg.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oSegs(i).Seg.SegmentType = SegmentTypes.Line And oSeg.Seg.SegmentType = SegmentTypes.Radius Or _
+            oSegs(i).Seg.SegmentType = SegmentTypes.Radius And oSeg.Seg.SegmentType = SegmentTypes.Line Then
                 Dim ISstart As Boolean
                 Dim oLine As LineSegment
                 Dim oRad As RadiusSegment
 
-                If oSegs(i).Seg.SegmentType = SegmentTypes.LineSegment Then
+                If oSegs(i).Seg.SegmentType = SegmentTypes.Line Then
                     ' ISstart is True when the line precedes the arc, and it becomes
                     ' TrimRadiusSegment's StartPoint flag.
                     ISstart = True
@@ -550,7 +550,7 @@ Partial Public Class GP13
                 If Not ConnectionPoint Is Nothing Then
                     TrimRadiusSegment(oRad, ConnectionPoint, ISstart)
                     Dim newangle As Double = GetAngle(oLine)
-                    If oSegs(i).Seg.SegmentType = SegmentTypes.LineSegment Then
+                    If oSegs(i).Seg.SegmentType = SegmentTypes.Line Then
                         ' A line is written back only if its direction stays within one degree
                         ' (pi/180 rad) of its angle before trimming.
                         If System.Math.Abs(newangle - LineAngle) < (Math.PI / 180) Then
@@ -561,7 +561,7 @@ Partial Public Class GP13
                         oSegs(i).RadSeg = oRad
                         oSegs(i).Seg = oRad
                     End If
-                    If oSeg.Seg.SegmentType = SegmentTypes.LineSegment Then
+                    If oSeg.Seg.SegmentType = SegmentTypes.Line Then
                         If System.Math.Abs(newangle - LineAngle) < (Math.PI / 180) Then
                             oSeg.LineSeg = oLine
                             oSeg.Seg = oLine

@@ -332,7 +332,7 @@ Public Class QuadSlider
             oGlassData.GlassSegments.Clear()
             oGlassData.DOSegments.Clear()
 
-            oGlassData.GlassShape = WindowTypes.Rectangular
+            oGlassData.GlassShape = WindowTypes.Rectangle
             oGlassData.StartX = dGlassInVX(i)
             oGlassData.StartY = dGlassInVY(i)
             oGlassData.Width = dGlassOutVX(i) - dGlassInVX(i)

@@ -424,7 +424,7 @@ Partial Public Class NonCS_DimensionLogic
         'A windowset with all of the above plus overall short dimensions is an L shape type termination.
         'A windowset with all of the above plus overall short dimension is an L shape type termination.
         Select Case SourceWindowset.Shape
-            Case WindowTypes.Rectangular
+            Case WindowTypes.Rectangle
                 If DimensionListContains(SourceWindowset.Dimensions, New String() {"Overall Frame Width", "Overall Frame Height"}) Then bSwValid = True
             Case WindowTypes.DoubleTriangle
                 If DimensionListContains(SourceWindowset.Dimensions, New String() {"Overall Frame Width", "Overall Frame Height", _

@@ -487,7 +487,7 @@ Partial Public Class NonCS_DimensionLogic
                     If groupWidth > nomWidthDim.CompareValueTolerance Then
                         nomWidthDim.SetValueAndAnsweredBy(groupWidth, AnsweredBy.ProgramDefault)
                     Else
-                        nomWidthDim.SetValueAndAnsweredBy(-1, AnsweredBy.NotAnswered)
+                        nomWidthDim.SetValueAndAnsweredBy(-1, AnsweredBy.UnAnswered)
                     End If
                 End If
                 nomHeightDim = args.NomenclatureDimensions.FindByType(MeasurementTypes.Height)
@@ -496,7 +496,7 @@ Partial Public Class NonCS_DimensionLogic
                     If groupHeight > nomHeightDim.CompareValueTolerance Then
                         nomHeightDim.SetValueAndAnsweredBy(groupHeight, AnsweredBy.ProgramDefault)
                     Else
-                        nomHeightDim.SetValueAndAnsweredBy(-1, AnsweredBy.NotAnswered)
+                        nomHeightDim.SetValueAndAnsweredBy(-1, AnsweredBy.UnAnswered)
                     End If
                 End If
 

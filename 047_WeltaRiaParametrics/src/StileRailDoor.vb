@@ -653,7 +653,7 @@ Public Class StileRailDoor
             ' EndCutAngle only once StartCutAngle is 0 or more.
             oSegs(I).StartCutAngle = -1.0!
             oSegs(I).EndCutAngle = -1.0!
-            If oSegs(I).Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oSegs(I).Seg.SegmentType = SegmentTypes.Line Then
                 oSegs(I).LineSeg = oSegs(I).Seg
             Else
                 oSegs(I).RadSeg = oSegs(I).Seg
@@ -669,7 +669,7 @@ Public Class StileRailDoor
             ' angle found is at segment I's start joint.
             If I = 0 Then NextSeg = UBound(oSegs) Else NextSeg = I - 1
             TSeg1 = oSegs(NextSeg)
-            If oSegs(I).Seg.SegmentType = SegmentTypes.LineSegment And TSeg1.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oSegs(I).Seg.SegmentType = SegmentTypes.Line And TSeg1.Seg.SegmentType = SegmentTypes.Line Then
                 'Calc Settings by using interior angle
                 Dim LSeg As LineSegment() = New LineSegment() {TSeg1.Seg, oSegs(I).LineSeg}
                 Dim A, B, C As Double
@@ -683,9 +683,9 @@ Public Class StileRailDoor
                 Angle = Acos(((A ^ 2) + (B ^ 2) - (C ^ 2)) / (2 * A * B))
                 oSegs(I).StartAngle = Angle
                 oSegs(NextSeg).EndAngle = Angle
-            ElseIf oSegs(I).Seg.SegmentType = SegmentTypes.LineSegment Or TSeg1.Seg.SegmentType = SegmentTypes.LineSegment Then
+            ElseIf oSegs(I).Seg.SegmentType = SegmentTypes.Line Or TSeg1.Seg.SegmentType = SegmentTypes.Line Then
                 Dim LSeg(0) As LineSegment
-                If oSegs(I).Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                If oSegs(I).Seg.SegmentType = SegmentTypes.Radius Then
                     RS(0) = oSegs(I).Seg
                     LSeg(0) = TSeg1.Seg
                 Else
@@ -696,7 +696,7 @@ Public Class StileRailDoor
                 A = Sqrt((LSeg(0).StartX - LSeg(0).EndX) ^ 2 + (LSeg(0).StartY - LSeg(0).EndY) ^ 2)
                 ' When this segment is the arc, the previous line ends at the joint. When this
                 ' segment is the line, the joint is at the line's start.
-                If oSegs(I).Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                If oSegs(I).Seg.SegmentType = SegmentTypes.Radius Then
                     B = Sqrt((RS(0).CenterX - LSeg(0).EndX) ^ 2 + (RS(0).CenterY - LSeg(0).EndY) ^ 2)
                     C = Sqrt((RS(0).CenterX - LSeg(0).StartX) ^ 2 + (RS(0).CenterY - LSeg(0).StartY) ^ 2)
                     Angle = Acos(((A ^ 2) + (B ^ 2) - (C ^ 2)) / (2 * A * B))
@@ -755,7 +755,7 @@ Public Class StileRailDoor
             CompPoint.Y = CP(1)
             oComp.EndPoint = CompPoint
             Dim L, L1, AngleTan As Double
-            If oComp.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oComp.Seg.SegmentType = SegmentTypes.Line Then
                 ' A line's CompLength is the distance between its offset corners, projected onto
                 ' the line's own direction. Cos gives the same result when the angle difference
                 ' wraps across 0.
@@ -778,7 +778,7 @@ Public Class StileRailDoor
             ' Head lines that are vertical within 1/32 become LeftSide when running up and
             ' RightSide when running down, as in a clockwise loop. This runs after the corner
             ' points, so GetSettings above still saw Head.
-            If oSegs(I).Seg.SegmentType = SegmentTypes.LineSegment AndAlso oSegs(I).Orientation = Parametrics.StileRailDoor.Orientation.Head Then
+            If oSegs(I).Seg.SegmentType = SegmentTypes.Line AndAlso oSegs(I).Orientation = Parametrics.StileRailDoor.Orientation.Head Then
                 If oSegs(I).LineSeg.StartX + 1! / 32 > oSegs(I).LineSeg.EndX And oSegs(I).LineSeg.StartX - 1! / 32 < oSegs(I).LineSeg.EndX Then
                     If oSegs(I).LineSeg.StartY < oSegs(I).LineSeg.EndY Then
                         oSegs(I).Orientation = Parametrics.StileRailDoor.Orientation.LeftSide
@@ -945,9 +945,9 @@ Public Class StileRailDoor
         Dim CT As ConstructionType
         Dim Angle As Double
         Dim Settings(1) As Single
-        If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+        If oCompSeg1.Seg.SegmentType = SegmentTypes.Line Or oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
             Dim X, Y, X1, Y1 As Double
-            If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oCompSeg1.Seg.SegmentType = SegmentTypes.Line Then
                 X = oCompSeg1.LineSeg.StartX
                 Y = oCompSeg1.LineSeg.StartY
             Else
@@ -957,7 +957,7 @@ Public Class StileRailDoor
                 X = oCompSeg1.RadSeg.CenterX + oCompSeg1.RadSeg.Radius * Cos(Angle)
                 Y = oCompSeg1.RadSeg.CenterY + oCompSeg1.RadSeg.Radius * Sin(Angle)
             End If
-            If oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
                 X1 = oCompSeg2.LineSeg.EndX
                 Y1 = oCompSeg2.LineSeg.EndY
             Else
@@ -972,7 +972,7 @@ Public Class StileRailDoor
             Else
                 Angle = oCompSeg1.EndAngle
             End If
-        ElseIf oCompSeg1.Seg.SegmentType <> SegmentTypes.LineSegment AndAlso oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+        ElseIf oCompSeg1.Seg.SegmentType <> SegmentTypes.Line AndAlso oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
         End If
         Select Case oCompSeg1.Orientation
             ' None is the default Orientation of a new CompSegment. It gives a miter with SillO on
@@ -1028,7 +1028,7 @@ Public Class StileRailDoor
                     Case Parametrics.StileRailDoor.Orientation.LeftStepHead 'Do nothing
                     Case Parametrics.StileRailDoor.Orientation.RightStepHead 'Do nothing
                     Case Parametrics.StileRailDoor.Orientation.Head
-                        If (oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment) And (oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment) Then
+                        If (oCompSeg1.Seg.SegmentType = SegmentTypes.Line) And (oCompSeg2.Seg.SegmentType = SegmentTypes.Line) Then
                             CT = CSettings.PolyPointSill
                         Else
                             CT = CSettings.RadEyeSill
@@ -1133,7 +1133,7 @@ Public Class StileRailDoor
                             Settings(1) = CSettings.HeadO
                         End If
                     Case Parametrics.StileRailDoor.Orientation.Head
-                        If Angle + 1 / 32 > PI / 2 And Angle - 1 / 32 < PI / 2 And oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+                        If Angle + 1 / 32 > PI / 2 And Angle - 1 / 32 < PI / 2 And oCompSeg1.Seg.SegmentType = SegmentTypes.Line And oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
                             CT = CSettings.RectHead
                             Select Case CT
                                 Case ConstructionType.LapHeadThrough
@@ -1149,7 +1149,7 @@ Public Class StileRailDoor
                             End Select
                         Else
                             If Angle > PI / 2 Then
-                                If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                                If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                     CT = CSettings.RadExtEyeSide
                                 Else
                                     CT = CSettings.PolyTrapSSide
@@ -1157,7 +1157,7 @@ Public Class StileRailDoor
                                 ' And binds tighter than Or, so a radius oCompSeg1 takes this
                                 ' branch at any angle. The near-π test applies only when oCompSeg2
                                 ' is the radius.
-                                If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment And Angle + 1 / 32 > PI And Angle - 1 / 32 < PI Then 'Check if arc connection is 9 or 3
+                                If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius And Angle + 1 / 32 > PI And Angle - 1 / 32 < PI Then 'Check if arc connection is 9 or 3
                                     CT = ConstructionType.Miter
                                     Settings(0) = CSettings.HeadO + CSettings.HeadT
                                     Settings(1) = CSettings.HeadO + CSettings.HeadT
@@ -1176,7 +1176,7 @@ Public Class StileRailDoor
                                     End Select
                                 End If
                             Else
-                                If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                                If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                     CT = CSettings.RadQEyeTSide
                                 Else
                                     CT = CSettings.PolyTrapTSide
@@ -1200,7 +1200,7 @@ Public Class StileRailDoor
             Case Parametrics.StileRailDoor.Orientation.Head
                 Select Case oCompSeg2.Orientation
                     Case Parametrics.StileRailDoor.Orientation.Sill
-                        If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                        If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                             CT = CSettings.RadEyeSill
                         ElseIf Angle + 1 / 32 > PI / 2 And Angle - 1 / 32 < PI / 2 Then
                             CT = CSettings.RectSill
@@ -1222,7 +1222,7 @@ Public Class StileRailDoor
                                 Settings(1) = CSettings.SillO + CSettings.SillT
                         End Select
                     Case Parametrics.StileRailDoor.Orientation.LeftSide, Parametrics.StileRailDoor.Orientation.RightSide
-                        If Angle + 1 / 32 > PI / 2 And Angle - 1 / 32 < PI / 2 And oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+                        If Angle + 1 / 32 > PI / 2 And Angle - 1 / 32 < PI / 2 And oCompSeg1.Seg.SegmentType = SegmentTypes.Line And oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
                             CT = CSettings.RectHead
                             Select Case CT
                                 Case ConstructionType.LapHeadThrough
@@ -1238,12 +1238,12 @@ Public Class StileRailDoor
                             End Select
                         Else
                             If Angle > PI / 2 Then
-                                If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                                If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                     CT = CSettings.RadExtEyeSide
                                 Else
                                     CT = CSettings.PolyTrapSSide
                                 End If
-                                If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                                If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                     Select Case CT
                                         Case ConstructionType.LapHeadThrough
                                             Settings(0) = CSettings.HeadO + CSettings.HeadT
@@ -1276,7 +1276,7 @@ Public Class StileRailDoor
                                     End Select
                                 End If
                             Else
-                                If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                                If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                     CT = CSettings.RadQEyeTSide
                                 Else
                                     CT = CSettings.PolyTrapTSide
@@ -1298,7 +1298,7 @@ Public Class StileRailDoor
                         End If
                     Case Parametrics.StileRailDoor.Orientation.LeftStepHead
                         CT = ConstructionType.Miter
-                        If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                        If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                             Settings(0) = CSettings.HeadO + CSettings.HeadT
                             Settings(1) = CSettings.HeadO + CSettings.HeadT
                         Else
@@ -1307,7 +1307,7 @@ Public Class StileRailDoor
                         End If
                     Case Parametrics.StileRailDoor.Orientation.RightStepHead
                         CT = ConstructionType.Miter
-                        If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                        If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                             Settings(0) = CSettings.HeadO + CSettings.HeadT
                             Settings(1) = CSettings.HeadO + CSettings.HeadT
                         Else
@@ -1315,7 +1315,7 @@ Public Class StileRailDoor
                             Settings(1) = CSettings.HeadO
                         End If
                     Case Parametrics.StileRailDoor.Orientation.Head
-                        If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                        If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius And oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                             ' Two arcs that run on from each other form one curve, and both take
                             ' full head offsets; the comparison is exact. Otherwise they meet at a
                             ' point, and RadGothicHead decides.
@@ -1338,7 +1338,7 @@ Public Class StileRailDoor
                                         Settings(1) = CSettings.HeadO + CSettings.HeadT
                                 End Select
                             End If
-                        ElseIf oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                        ElseIf oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                             Settings(0) = CSettings.HeadO + CSettings.HeadT
                             Settings(1) = CSettings.HeadO + CSettings.HeadT
                         Else
@@ -1445,7 +1445,7 @@ Public Class StileRailDoor
                 Settings(0) = CSettings.HeadO + CSettings.HeadT
                 Settings(1) = CSettings.HeadO + CSettings.HeadT
         End Select
-        If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+        If oCompSeg1.Seg.SegmentType = SegmentTypes.Line And oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
             If CT = ConstructionType.Miter Then
                 If oCompSeg1.LineSeg.StartX + 1! / 32 > oCompSeg2.LineSeg.EndX And oCompSeg1.LineSeg.StartX - 1! / 32 < oCompSeg2.LineSeg.EndX And oCompSeg1.LineSeg.StartY + 1! / 32 > oCompSeg2.LineSeg.EndY And oCompSeg1.LineSeg.StartY - 1! / 32 < oCompSeg2.LineSeg.EndY Then
                     ' A miter splits the interior angle evenly: π/2 gives π/4 on each side, and
@@ -1468,7 +1468,7 @@ Public Class StileRailDoor
                     oCompSeg1.EndCutAngle = System.Math.Abs(Angle - (PI / 2))
                 End If
             End If
-        ElseIf oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+        ElseIf oCompSeg1.Seg.SegmentType = SegmentTypes.Radius And oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
             ' Two arcs get a 0 cut in whichever of oCompSeg1's cut slots is still unset.
             If oCompSeg1.StartCutAngle >= 0.0! Then
                 oCompSeg1.EndCutAngle = 0.0!
@@ -1485,7 +1485,7 @@ Public Class StileRailDoor
             ReDim CP(1), CP1(1)
             ' The line is turned so it runs into the arc in path order. When it is reversed,
             ' Multiplyer flips its offset so the offset stays on the same side.
-            If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oCompSeg1.Seg.SegmentType = SegmentTypes.Line Then
                 'Orient Line Segment
                 oCS = oCompSeg1
                 oCS2 = oCompSeg2
@@ -1588,19 +1588,19 @@ Public Class StileRailDoor
         Dim ISS(1) As ISegment
         Dim CL() As Single
         ReDim CL(1)
-        If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment Then
+        If oCompSeg1.Seg.SegmentType = SegmentTypes.Line Then
             ' The arguments are structure copies, so filling the typed view here does not reach
             ' the caller's array.
             If oCompSeg1.LineSeg Is Nothing Then oCompSeg1.LineSeg = oCompSeg1.Seg
-        ElseIf oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+        ElseIf oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Then
             If oCompSeg1.RadSeg Is Nothing Then oCompSeg1.RadSeg = oCompSeg1.Seg
         End If
-        If oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+        If oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
             If oCompSeg2.LineSeg Is Nothing Then oCompSeg2.LineSeg = oCompSeg2.Seg
-        ElseIf oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+        ElseIf oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
             If oCompSeg2.RadSeg Is Nothing Then oCompSeg2.RadSeg = oCompSeg2.Seg
         End If
-        If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment Then
+        If oCompSeg1.Seg.SegmentType = SegmentTypes.Line Then
             ' CompOffset is negated. A positive offset then moves a line to the left of its
             ' direction and moves an arc away from its centre, both outward for a clockwise loop.
             OL(0) = OffsetLine(oCompSeg1.LineSeg, -CompOffset1)
@@ -1609,7 +1609,7 @@ Public Class StileRailDoor
             ORS(0) = OffsetRadius(oCompSeg1.RadSeg, -CompOffset1)
             ISS(0) = New RadiusSegment(ORS(0).Radius, ORS(0).CenterX, ORS(0).CenterY, ORS(0).StartAngle, ORS(0).EndAngle)
         End If
-        If oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+        If oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
             OL(1) = OffsetLine(oCompSeg2.LineSeg, -CompOffset2)
             ISS(1) = New LineSegment(OL(1).StartX, OL(1).StartY, OL(1).EndX, OL(1).EndY)
         Else
@@ -1620,11 +1620,11 @@ Public Class StileRailDoor
         ' reference types, so the trimmed ends are read back from these same objects.
         Fillet(ISS(0), ISS(1))
         Dim LS As LineSegment
-        If ISS(0).SegmentType = SegmentTypes.LineSegment Then
+        If ISS(0).SegmentType = SegmentTypes.Line Then
             LS = ISS(0)
             CL(0) = LS.EndX
             CL(1) = LS.EndY
-        ElseIf ISS(1).SegmentType = SegmentTypes.LineSegment Then
+        ElseIf ISS(1).SegmentType = SegmentTypes.Line Then
             LS = ISS(1)
             CL(0) = LS.StartX
             CL(1) = LS.StartY
@@ -1642,7 +1642,7 @@ Public Class StileRailDoor
     End Function
     Private Function Fillet(ByRef ISeg1 As ISegment, ByRef ISeg2 As ISegment) As Boolean
         Dim FilletSegs(1) As RadiusSegment
-        If ISeg1.SegmentType = SegmentTypes.LineSegment And ISeg2.SegmentType = SegmentTypes.LineSegment Then
+        If ISeg1.SegmentType = SegmentTypes.Line And ISeg2.SegmentType = SegmentTypes.Line Then
             Dim Line1, Line2 As LineSegment
             Dim XCoord, YCoord As Double
             Dim CP As Boolean
@@ -1657,11 +1657,11 @@ Public Class StileRailDoor
                 Line2.StartX = XCoord
                 Line2.StartY = YCoord
             End If
-        ElseIf (ISeg1.SegmentType = SegmentTypes.LineSegment And ISeg2.SegmentType = SegmentTypes.RadiusSegment) Or _
-                (ISeg1.SegmentType = SegmentTypes.RadiusSegment And ISeg2.SegmentType = SegmentTypes.LineSegment) Then
+        ElseIf (ISeg1.SegmentType = SegmentTypes.Line And ISeg2.SegmentType = SegmentTypes.Radius) Or _
+                (ISeg1.SegmentType = SegmentTypes.Radius And ISeg2.SegmentType = SegmentTypes.Line) Then
             Dim oRadius As RadiusSegment
             Dim oLine As LineSegment
-            If ISeg1.SegmentType = SegmentTypes.LineSegment Then
+            If ISeg1.SegmentType = SegmentTypes.Line Then
                 oLine = ISeg1
                 oRadius = ISeg2
                 GetLineRadiusConnection(oLine, oRadius)

@@ -371,7 +371,7 @@ Partial Public Class Description 'PK230.591         '
                 Case "Welded PVC"
                     LeadTimeCol.Add("TransomRectangularPVCFrame")       'PK20.591
                     Select Case oW.Shape
-                        Case WindowTypes.Rectangular
+                        Case WindowTypes.Rectangle
                         ' Square, half-circle head and square head are the standard PVC transom
                         ' shapes. Every other shape takes the custom code.
                         Case WindowTypes.Square, WindowTypes.SingleHalfCircleHead, WindowTypes.SingleSquareHead
@@ -383,7 +383,7 @@ Partial Public Class Description 'PK230.591         '
                     ' Wood adds only the rectangular frame code, whatever the shape.
                     LeadTimeCol.Add("TransomRectangularWoodFrame")      'PK20.591
                     Select Case oW.Shape
-                        Case WindowTypes.Square, WindowTypes.Rectangular
+                        Case WindowTypes.Square, WindowTypes.Rectangle
                         Case WindowTypes.SingleHalfCircleHead, WindowTypes.SingleSquareHead
                     End Select
             End Select

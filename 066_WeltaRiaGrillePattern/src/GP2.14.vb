@@ -56,7 +56,7 @@ Partial Public Class GP2
         For i = 0 To UBound(oCompSegs)
             CompSegs(i).Orientation = oCompSegs(i).Orientation
             If oCompSegs(i).Seg IsNot Nothing Then
-                If oCompSegs(i).Seg.SegmentType = SegmentTypes.LineSegment Then
+                If oCompSegs(i).Seg.SegmentType = SegmentTypes.Line Then
                     TempLineSeg = oCompSegs(i).Seg
                     CompSegs(i).LineSeg = New LineSegment(TempLineSeg.StartX, TempLineSeg.StartY, TempLineSeg.EndX, TempLineSeg.EndY)
                     CompSegs(i).Seg = CompSegs(i).LineSeg
@@ -143,7 +143,7 @@ Partial Public Class GP2
         For i = 0 To UBound(CompSegs)
             CompSegs(i).StartCutAngle = -1
             CompSegs(i).EndCutAngle = -1
-            If CompSegs(i).Seg.SegmentType = SegmentTypes.LineSegment Then
+            If CompSegs(i).Seg.SegmentType = SegmentTypes.Line Then
                 CompSegs(i).LineSeg = CompSegs(i).Seg
             Else
                 CompSegs(i).RadSeg = CompSegs(i).Seg
@@ -169,8 +169,8 @@ Partial Public Class GP2
 
             CompSeg = CompSegs(x)
 
-            If (CompSegs(i).Seg.SegmentType = SegmentTypes.LineSegment) And _
-               (CompSeg.Seg.SegmentType = SegmentTypes.LineSegment) Then
+            If (CompSegs(i).Seg.SegmentType = SegmentTypes.Line) And _
+               (CompSeg.Seg.SegmentType = SegmentTypes.Line) Then
                 LineSegs(0) = CompSeg.Seg    'Line Segment
                 LineSegs(1) = CompSegs(i).LineSeg    'Line Segment
                 SideA = Sqrt((LineSegs(0).StartX - LineSegs(0).EndX) ^ 2 + _
@@ -187,9 +187,9 @@ Partial Public Class GP2
                                                 (2 * SideA * SideB))
                 CompSegs(i).JoineryStartAngle = RDAngle
                 CompSegs(x).JoineryEndAngle = RDAngle
-            ElseIf (CompSegs(i).Seg.SegmentType = SegmentTypes.LineSegment) Or _
-                (CompSeg.Seg.SegmentType = SegmentTypes.LineSegment) Then
-                If CompSegs(i).Seg.SegmentType = SegmentTypes.RadiusSegment Then
+            ElseIf (CompSegs(i).Seg.SegmentType = SegmentTypes.Line) Or _
+                (CompSeg.Seg.SegmentType = SegmentTypes.Line) Then
+                If CompSegs(i).Seg.SegmentType = SegmentTypes.Radius Then
                     RadiusSegs(0) = CompSegs(i).Seg 'Radius Segment
                     LineSegs(0) = CompSeg.Seg    'Line Segment
                 Else
@@ -204,7 +204,7 @@ Partial Public Class GP2
                 ' the line and the radius to the joint, and it is turned into the angle against
                 ' the arc by adding or subtracting PI/2. Which one depends on which side of PI/2
                 ' the joint lies, seen from the centre.
-                If CompSegs(i).Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                If CompSegs(i).Seg.SegmentType = SegmentTypes.Radius Then
                     SideB = Sqrt((RadiusSegs(0).CenterX - LineSegs(0).EndX) ^ 2 + _
                                                     (RadiusSegs(0).CenterY - LineSegs(0).EndY) ^ 2)
                     SideC = Sqrt((RadiusSegs(0).CenterX - LineSegs(0).StartX) ^ 2 + _
@@ -263,7 +263,7 @@ Partial Public Class GP2
 
             CompSeg.StartPoint = MiddlePoint
 
-            If CompSeg.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+            If CompSeg.Seg.SegmentType = SegmentTypes.Radius Then
                 ' The start point gives RadiusEndAngle and the end point gives RadiusStartAngle.
                 ' The arc angle names are the reverse of the point names.
                 eAngle = GetAngle(CompSeg.RadSeg.CenterX, CompSeg.RadSeg.CenterY, MiddlePoint.X, MiddlePoint.Y)
@@ -278,7 +278,7 @@ Partial Public Class GP2
             MiddlePoint = GetConnectionLoc(CompSeg, TempCompSeg, PtrnCA(0), PtrnCA(1))
             CompSeg.EndPoint = MiddlePoint
 
-            If CompSeg.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+            If CompSeg.Seg.SegmentType = SegmentTypes.Radius Then
                 sAngle = GetAngle(CompSeg.RadSeg.CenterX, CompSeg.RadSeg.CenterY, MiddlePoint.X, MiddlePoint.Y)
                 CompSeg.RadiusStartAngle = sAngle
 
@@ -326,7 +326,7 @@ Partial Public Class GP2
                 If CompSeg.RadiusSweepAngle = 0 Then CompSeg.RadiusSweepAngle = 6.278821984049601
             End If
 
-            If CompSeg.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If CompSeg.Seg.SegmentType = SegmentTypes.Line Then
                 tempStartAngle = GetAngle(CompSeg.LineSeg)
                 tempTotalDist = Sqrt((CompSeg.EndPoint.X - CompSeg.StartPoint.X) ^ 2 + _
                                                 (CompSeg.EndPoint.Y - CompSeg.StartPoint.Y) ^ 2)
@@ -354,7 +354,7 @@ Partial Public Class GP2
         Next
 
         For i = 0 To UBound(CompSegs)
-            If (CompSegs(i).Seg.SegmentType = SegmentTypes.LineSegment) Then
+            If (CompSegs(i).Seg.SegmentType = SegmentTypes.Line) Then
                 If (CompSegs(i).Orientation = CSOrientation.Head) Then
                     ' A head line whose ends are within 1/32 of each other in X counts as
                     ' vertical. It becomes a left or right side by its Y direction.
@@ -367,7 +367,7 @@ Partial Public Class GP2
                         End If
                     End If
                 End If
-            ElseIf (CompSegs(i).Seg.SegmentType = SegmentTypes.RadiusSegment) Then
+            ElseIf (CompSegs(i).Seg.SegmentType = SegmentTypes.Radius) Then
                 If (CompSegs(i).Orientation = CSOrientation.None) Then CompSegs(i).Orientation = CSOrientation.Head
             End If
         Next

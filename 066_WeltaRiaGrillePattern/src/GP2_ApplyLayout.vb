@@ -1871,7 +1871,7 @@ Partial Public Class GP2
                     ' the last arc's length. EndAngle × Radius is taken as that arc's length; for
                     ' example, π × 10 is about 31.4.
                     For Each Seg In NewGlass.DOSegments
-                        If Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                        If Seg.SegmentType = SegmentTypes.Radius Then
                             SpokeSegments.Add(Seg)
                             TRadSegment = CType(Seg, RadiusSegment)
                             TotalLength = CSng(Math.Abs(TRadSegment.EndAngle * TRadSegment.Radius))

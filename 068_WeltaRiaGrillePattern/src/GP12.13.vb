@@ -204,7 +204,7 @@ Partial Public Class GP12
         For x = 0 To UBound(oCompSegs)
             oCompSegs2(x).Orientation = oCompSegs(x).Orientation
             If Not (oCompSegs(x).Seg Is Nothing) Then
-                If oCompSegs(x).Seg.SegmentType = SegmentTypes.LineSegment Then
+                If oCompSegs(x).Seg.SegmentType = SegmentTypes.Line Then
                     TempLineSeg = oCompSegs(x).Seg
                     oCompSegs2(x).LineSeg = New LineSegment(TempLineSeg.StartX, TempLineSeg.StartY, TempLineSeg.EndX, TempLineSeg.EndY)
                     oCompSegs2(x).Seg = oCompSegs2(x).LineSeg
@@ -288,7 +288,7 @@ Partial Public Class GP12
             ' -1 marks the cut angles as not yet set.
             oCompSegs2(i).StartCutAngle = -1
             oCompSegs2(i).EndCutAngle = -1
-            If oCompSegs2(i).Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oCompSegs2(i).Seg.SegmentType = SegmentTypes.Line Then
                 oCompSegs2(i).LineSeg = oCompSegs2(i).Seg
             Else
                 oCompSegs2(i).RadSeg = oCompSegs2(i).Seg
@@ -313,7 +313,7 @@ Partial Public Class GP12
                 x = i - 1
             End If
             oAdjCS = oCompSegs2(x)
-            If oCompSegs2(i).Seg.SegmentType = SegmentTypes.LineSegment And oAdjCS.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oCompSegs2(i).Seg.SegmentType = SegmentTypes.Line And oAdjCS.Seg.SegmentType = SegmentTypes.Line Then
                 LineSegs(0) = oAdjCS.Seg
                 LineSegs(1) = oCompSegs2(i).LineSeg
 
@@ -327,8 +327,8 @@ Partial Public Class GP12
                 JAngle = Acos((b ^ 2 + c ^ 2 - a ^ 2) / (2 * b * c))
                 oCompSegs2(i).JoineryStartAngle = JAngle
                 oCompSegs2(x).JoineryEndAngle = JAngle
-            ElseIf oCompSegs2(i).Seg.SegmentType = SegmentTypes.LineSegment Or oAdjCS.Seg.SegmentType = SegmentTypes.LineSegment Then
-                If oCompSegs2(i).Seg.SegmentType = SegmentTypes.RadiusSegment Then
+            ElseIf oCompSegs2(i).Seg.SegmentType = SegmentTypes.Line Or oAdjCS.Seg.SegmentType = SegmentTypes.Line Then
+                If oCompSegs2(i).Seg.SegmentType = SegmentTypes.Radius Then
                     RadSegs(0) = oCompSegs2(i).Seg
                     LineSegs(0) = oAdjCS.Seg
                 Else
@@ -336,7 +336,7 @@ Partial Public Class GP12
                     LineSegs(0) = oCompSegs2(i).Seg
                 End If
                 b = Sqrt((LineSegs(0).StartX - LineSegs(0).EndX) ^ 2 + (LineSegs(0).StartY - LineSegs(0).EndY) ^ 2)
-                If oCompSegs2(i).Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                If oCompSegs2(i).Seg.SegmentType = SegmentTypes.Radius Then
                     ' Here the line ends where the arc begins, so c runs from the arc center to
                     ' the line's end and a runs from the center to the line's start.
                     c = Sqrt((RadSegs(0).CenterX - LineSegs(0).EndX) ^ 2 + (RadSegs(0).CenterY - LineSegs(0).EndY) ^ 2)
@@ -393,7 +393,7 @@ Partial Public Class GP12
             booSetting = GetSettings(oCS, oAdjCS, CS, False)
             ConnectionLoc = GetConnectionLoc(oAdjCS, oCS, booSetting(1), booSetting(0))
             oCS.StartPoint = ConnectionLoc
-            If oCS.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+            If oCS.Seg.SegmentType = SegmentTypes.Radius Then
                 a = GetAngle(oCS.RadSeg.CenterX, oCS.RadSeg.CenterY, ConnectionLoc.X, ConnectionLoc.Y)
                 ' The angle at this segment's start joint is stored in RadiusEndAngle, and the end
                 ' joint's angle in RadiusStartAngle. The sweep branches below depend on that
@@ -410,7 +410,7 @@ Partial Public Class GP12
             booSetting = GetSettings(oCS, oAdjCS, CS, True)
             ConnectionLoc = GetConnectionLoc(oCS, oAdjCS, booSetting(0), booSetting(1))
             oCS.EndPoint = ConnectionLoc
-            If oCS.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+            If oCS.Seg.SegmentType = SegmentTypes.Radius Then
                 b = GetAngle(oCS.RadSeg.CenterX, oCS.RadSeg.CenterY, ConnectionLoc.X, ConnectionLoc.Y)
                 oCS.RadiusStartAngle = b
                 ' This is a tolerance of 10 degrees (2 * PI / 36) around the quadrant limits, used
@@ -443,7 +443,7 @@ Partial Public Class GP12
                 End If
             End If
 
-            If oCS.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oCS.Seg.SegmentType = SegmentTypes.Line Then
                 ' LineLength is used as an angle here: the joint-to-joint distance is projected
                 ' onto the segment's own direction. Example: a distance of 10 at 0.1 rad off the
                 ' line gives 10 * Cos(0.1) = 9.95.
@@ -469,7 +469,7 @@ Partial Public Class GP12
         Next
 
         For i = 0 To UBound(oCompSegs2)
-            If oCompSegs2(i).Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oCompSegs2(i).Seg.SegmentType = SegmentTypes.Line Then
                 If oCompSegs2(i).Orientation = GP12.CSOrientation.Head Then
                     ' A Head line whose ends differ in X by less than 0.03125 counts as vertical
                     ' and is retagged as a side. Rising Y means LeftSide; otherwise it becomes
@@ -482,7 +482,7 @@ Partial Public Class GP12
                         End If
                     End If
                 End If
-            ElseIf oCompSegs2(i).Seg.SegmentType = SegmentTypes.RadiusSegment Then
+            ElseIf oCompSegs2(i).Seg.SegmentType = SegmentTypes.Radius Then
                 ' Arcs without an orientation default to Head.
                 If oCompSegs2(i).Orientation = GP12.CSOrientation.None Then
                     oCompSegs2(i).Orientation = GP12.CSOrientation.Head

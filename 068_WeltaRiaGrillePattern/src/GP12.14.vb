@@ -25,10 +25,10 @@ Partial Public Class GP12 : Inherits clsGrillePattern
 
         ' The joinery angle is chosen only when at least one segment is a line, by testing whether
         ' Seg1 and Seg2 meet at the points taken below.
-        If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+        If oCompSeg1.Seg.SegmentType = SegmentTypes.Line Or oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
             ' One of them is rectilinear
             Dim pt1X, pt1Y As Double
-            If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oCompSeg1.Seg.SegmentType = SegmentTypes.Line Then
                 ' Seg1 is rectilinear
                 pt1X = oCompSeg1.LineSeg.StartX
                 pt1Y = oCompSeg1.LineSeg.StartY
@@ -40,7 +40,7 @@ Partial Public Class GP12 : Inherits clsGrillePattern
                 pt1X = oCompSeg1.RadSeg.CenterX + oCompSeg1.RadSeg.Radius * Cos(angle)
                 pt1Y = oCompSeg1.RadSeg.CenterY + oCompSeg1.RadSeg.Radius * Sin(angle)
             End If
-            If oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
                 ' For a line Seg2 its end point is used; for an arc Seg2 its start point is used.
                 X = oCompSeg2.LineSeg.EndX
                 Y = oCompSeg2.LineSeg.EndY
@@ -62,7 +62,7 @@ Partial Public Class GP12 : Inherits clsGrillePattern
                 angle = oCompSeg1.JoineryEndAngle
             End If
 
-        ElseIf oCompSeg1.Seg.SegmentType <> SegmentTypes.LineSegment AndAlso oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+        ElseIf oCompSeg1.Seg.SegmentType <> SegmentTypes.Line AndAlso oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
             ' Seg1 is radial and Seg2 is rectilinear
         End If
 
@@ -176,7 +176,7 @@ Partial Public Class GP12 : Inherits clsGrillePattern
                         Case CSOrientation.Head
                             ' Two lines meeting sill to head use the polygon point setting. If
                             ' either segment is an arc, the radial eye setting decides.
-                            If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+                            If oCompSeg1.Seg.SegmentType = SegmentTypes.Line And oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
                                 ' Polygon Point End depends on opening or post
                                 [CType] = CSettings.PolyPointSill
                             Else
@@ -384,7 +384,7 @@ Partial Public Class GP12 : Inherits clsGrillePattern
                             ' The corner is square only when angle is within 1/32 of PI/2 and both
                             ' segments are lines. A square corner involving an arc goes on to the
                             ' other branches.
-                            If angle + 1 / 32 > PI / 2 And angle - 1 / 32 < PI / 2 And oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+                            If angle + 1 / 32 > PI / 2 And angle - 1 / 32 < PI / 2 And oCompSeg1.Seg.SegmentType = SegmentTypes.Line And oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
                                 ' Rectangle Post Head Side
                                 [CType] = CSettings.RectHead
                                 Select Case [CType]
@@ -556,7 +556,7 @@ Partial Public Class GP12 : Inherits clsGrillePattern
                         Case CSOrientation.LeftSide, CSOrientation.RightSide
                             ' As in the side-to-head case, square needs both the angle tolerance
                             ' and two lines.
-                            If angle + 1 / 32 > PI / 2 And angle - 1 / 32 < PI / 2 And oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+                            If angle + 1 / 32 > PI / 2 And angle - 1 / 32 < PI / 2 And oCompSeg1.Seg.SegmentType = SegmentTypes.Line And oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
                                 ' Rectangle Head Side Post
                                 [CType] = CSettings.RectHead
                                 Select Case [CType]
@@ -888,7 +888,7 @@ Partial Public Class GP12 : Inherits clsGrillePattern
         ' These are cut angles for two lines. A miter splits the corner, while a lap takes its
         ' departure from square. For example, angle = PI/2 gives PI/4 for a miter and 0 for a lap,
         ' and angle = 2*PI/3 gives PI/6 for both.
-        If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+        If oCompSeg1.Seg.SegmentType = SegmentTypes.Line And oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
             If [CType] = ConstructionType.Miter Then
                 ' Seg1's start within 1/32 of Seg2's end puts the cut on Seg1's start and Seg2's
                 ' end; otherwise it goes on Seg2's start and Seg1's end. Here 1.0F / 32 is the
@@ -937,7 +937,7 @@ Partial Public Class GP12 : Inherits clsGrillePattern
             ' The line keeps its direction only when oCompSeg1First matches its position, meaning
             ' it is oCompSeg1 with True or oCompSeg2 with False. Otherwise it is rebuilt reversed
             ' and SegMultiple becomes -1.
-            If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oCompSeg1.Seg.SegmentType = SegmentTypes.Line Then
                 CompRect = oCompSeg1
                 CompCircle = oCompSeg2
                 If oCompSeg1First = False Then

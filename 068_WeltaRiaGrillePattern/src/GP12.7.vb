@@ -280,7 +280,7 @@ Partial Public Class GP12
 				Select Case oglass.GlassShape
 					Case WindowTypes.Pentagonal
 						iHgt = window.Dimensions("Frame Short Side").Value
-					Case WindowTypes.Quartercircle, WindowTypes.Rectangular, WindowTypes.HalfCircle, WindowTypes.Cathedral, WindowTypes.Radius, WindowTypes.Trapezoid, WindowTypes.Triangle
+					Case WindowTypes.Quartercircle, WindowTypes.Rectangle, WindowTypes.HalfCircle, WindowTypes.Cathedral, WindowTypes.Radius, WindowTypes.Trapezoid, WindowTypes.Triangle
 						iHgt = window.Dimensions("Frame Short Side").Value
 				End Select
 			End If

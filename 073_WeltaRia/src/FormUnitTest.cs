@@ -739,9 +739,9 @@ namespace WeltaRia
             LocalDataAccessTypes eDataAccessType;
             // Local runs use the compiled PK DLL, and remote runs use the cross-reference mdb.
             if( radioLocal.Checked )
-                eDataAccessType = LocalDataAccessTypes.PKDLL;
+                eDataAccessType = LocalDataAccessTypes.CodeBase;
             else
-                eDataAccessType = LocalDataAccessTypes.CrossReferenceMDB;
+                eDataAccessType = LocalDataAccessTypes.Access;
             CompiledPKDLLTypes eCompiledDLLType;
             if (radioButtonVBNET.Checked)
                 eCompiledDLLType = CompiledPKDLLTypes.VBNET;

@@ -747,7 +747,7 @@ namespace WeltaRia
                         for (int iStandardCount = 0; iStandardCount < ws.Standards.Count; ++iStandardCount)
                         {
                             Standard standard = ws.Standards[iStandardCount];
-                            if (standard.standardType == StandardTypes.Standard) 
+                            if (standard.standardType == StandardTypes.WindowBased) 
                             {
                                 // Mull groups are recalculated before each standard and again only
                                 // when applying it reports a change.
@@ -996,7 +996,7 @@ namespace WeltaRia
                         for (int iStandardCount = 0; iStandardCount < ws.Standards.Count; ++iStandardCount)
                         {
                             Standard standard = ws.Standards[iStandardCount];
-                            if (standard.standardType == StandardTypes.Standard) 
+                            if (standard.standardType == StandardTypes.WindowBased) 
                             {
                                 wg.CalcMullWindowGroups(false);
 

@@ -149,10 +149,6 @@ namespace WeltaRia
         // Named by the configurator's screens (132).
         DEC = 7,
         Nomenclature = 8,
-        // Named by the graphic DEC screen (132's FormMain) for its change of unit.
-        ReplaceExistingQuestions = ChangeWindowset,
-        // Named by 059's window and door configurator (appended).
-        Transformation = WindowGroupTransformation,
         // Named by 132's steps configurator (appended).
         AfterChangeUnitApplySet = 9,
         Copy = 10

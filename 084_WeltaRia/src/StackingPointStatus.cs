@@ -7,10 +7,6 @@ namespace WeltaRia
     {
         Filtered,
         Selected,
-        NotSelected,
-        Selectable = NotSelected,
-        Disabled = Filtered,
-        // 165's name for a point that can be selected.
-        Normal = NotSelected
+        NotSelected
     }
 }

@@ -2232,7 +2232,7 @@ namespace WeltaRia
 					if (unit != null)
 					{
 						// if it is split (or mulled), go to the original unit
-						while (unit.SubUnitType != SubUnitTypes.Normal)
+						while (unit.SubUnitType != SubUnitTypes.NotSpecified)
 						{
 							unit = unit.ParentWindow;
 						}
@@ -2411,7 +2411,7 @@ namespace WeltaRia
 					if (unit != null)
 					{
 						// if it is split (or mulled), go to the original unit
-						while (unit.SubUnitType != SubUnitTypes.Normal)
+						while (unit.SubUnitType != SubUnitTypes.NotSpecified)
 						{
 							unit = unit.ParentWindow;
 						}
@@ -2448,7 +2448,7 @@ namespace WeltaRia
 						// other sub-unit type leaves the result at 0.
 						switch (unit.SubUnitType)
 						{
-							case SubUnitTypes.Normal:
+							case SubUnitTypes.NotSpecified:
 								// if this is just a regular unit, go through it's children sashs and
 								// end up with total wingtip area of all sashes
 								foreach (AWindow temp in unit.SubUnits.GetByType(SubUnitTypes.Sash))
@@ -2611,7 +2611,7 @@ namespace WeltaRia
 					if (unit != null)
 					{
 						// if it is split (or mulled), go to the original unit
-						while (unit.SubUnitType != SubUnitTypes.Normal)
+						while (unit.SubUnitType != SubUnitTypes.NotSpecified)
 						{
 							unit = unit.ParentWindow;
 						}
@@ -2646,7 +2646,7 @@ namespace WeltaRia
 						// is measured alone. Other sub-unit types give 0.
 						switch (unit.SubUnitType)
 						{
-							case SubUnitTypes.Normal:
+							case SubUnitTypes.NotSpecified:
 								// if this is just a regular unit, go through it's children sashs and
 								// end up with total wingtip area of all sashes
 								foreach (AWindow temp in unit.SubUnits.GetByType(SubUnitTypes.Sash))
@@ -2800,7 +2800,7 @@ namespace WeltaRia
 					if (unit != null)
 					{
 						// if it is split (or mulled), go to the original unit
-						while (unit.SubUnitType != SubUnitTypes.Normal)
+						while (unit.SubUnitType != SubUnitTypes.NotSpecified)
 						{
 							unit = unit.ParentWindow;
 						}
@@ -2835,7 +2835,7 @@ namespace WeltaRia
 						// measured alone. Other sub-unit types give 0.
 						switch (unit.SubUnitType)
 						{
-							case SubUnitTypes.Normal:
+							case SubUnitTypes.NotSpecified:
 								// if this is just a regular unit, go through it's children sashs and
 								// end up with total wingtip area of all sashes
 								foreach (AWindow temp in unit.SubUnits.GetByType(SubUnitTypes.Sash))

@@ -297,7 +297,7 @@ Public Class Rectangle
             oGlass.GlassSegments.Clear()
             oGlass.DOSegments.Clear()
 
-            oGlass.GlassShape = WindowTypes.Simple_Opening
+            oGlass.GlassShape = WindowTypes.Rectangle
 
             oGlass.StartX = GlassStartX
             oGlass.StartY = GlassStartY

@@ -359,7 +359,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
         ' harmless here.
         If ADP.Shape <> 0 And ADP.Shape <> window.Shape Then
             Select Case window.SubUnitType
-                Case SubUnitTypes.Window, SubUnitTypes.WindowPanel
+                Case SubUnitTypes.NotSpecified, SubUnitTypes.WindowPanel
                     'Changing shape for ADPs can lead to H/D placement issues,
                     'so currently the intent is to only allow the sub unit of the apropriate ADPs
                     'or the original window to change shape.

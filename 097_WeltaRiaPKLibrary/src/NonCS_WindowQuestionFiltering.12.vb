@@ -309,7 +309,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
             ADP.Facing = window.Facing
         End If
         ' The shape is copied only for whole units. Sub-unit parametrics keep their own shape.
-        If window.SubUnitType = SubUnitTypes.Unit Then
+        If window.SubUnitType = SubUnitTypes.NotSpecified Then
             Dim extendedShape As ExtendedShapes = window.Shape
             If ADP.Shape <> extendedShape Then
                 bValueChanged = True

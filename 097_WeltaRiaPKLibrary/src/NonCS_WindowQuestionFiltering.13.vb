@@ -468,7 +468,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
 
 		If sourceWindow IsNot Nothing Then
 			Select Case sourceWindow.SubUnitType
-				Case SubUnitTypes.Window
+				Case SubUnitTypes.NotSpecified
 					Dim subUnitFrameGroup As FrameGroup = Nothing
 					Dim loopAgain As Boolean = False
 

@@ -211,7 +211,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
         ' This runs only for top-level units whose product type changed. An unanswered Sash
         ' Split is filled from a sibling in the same windowset, matched by answer backend
         ' name.
-        If window.SubUnitType = SubUnitTypes.None And NewTemplates.ProductType <> OldTemplates.ProductType Then
+        If window.SubUnitType = SubUnitTypes.NotSpecified And NewTemplates.ProductType <> OldTemplates.ProductType Then
             Dim slitDimension = window.Dimensions("Sash Split")
             If slitDimension IsNot Nothing AndAlso slitDimension.CurrentAnswer Is Nothing Then
                 For Each otherWindow As AWindow In window.ParentWindowset.Windows
@@ -334,7 +334,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
 
         If SharedLibrary.IsWindowsetADPSynced(Params.NewWindowSet, SharedLibrary.ADPSyncLevels.Dimensions) Then
             ' Windowsets more than one wide with any stacking type other than TrimMulls take
-            ' this branch. The StackingTypes.None branch below therefore only sees windowsets
+            ' this branch. The StackingTypes.NotSet branch below therefore only sees windowsets
             ' that are one wide.
             If Params.NewWindowSet.NumberWide > 1 And Params.NewWindowSet.StackingType <> StackingTypes.TrimMulls Then 'If it is an L shape {V} or T Shape {H}
 
@@ -408,7 +408,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
                     Next
                 End If ' End If Params.NewWindowSet.NumberWide > 1 Then
 
-            ElseIf Params.NewWindowSet.StackingType = StackingTypes.None Then 'single window stacking
+            ElseIf Params.NewWindowSet.StackingType = StackingTypes.NotSet Then 'single window stacking
 
                 ' Single-window stacking takes the grow size only from the lower windowset. An
                 ' upper neighbour is ignored here.

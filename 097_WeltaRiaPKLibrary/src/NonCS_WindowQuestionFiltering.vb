@@ -302,7 +302,7 @@ Partial Public Class NonCS_WindowQuestionFiltering
             If adp.IsValidToRecalculate Then
                adp.Recalculate(adp.ParentADP, adp.ParentADP, RecalculationDirections.Up)
             End If
-         ElseIf SourceWindow.SubUnitType = SubUnitTypes.NormalWindow Then
+         ElseIf SourceWindow.SubUnitType = SubUnitTypes.NotSpecified Then
             'If we need to sync subunit windows -- do that here
             For Each subWin As AWindow In GetAllSubUnits(SourceWindow, SubUnitTypes.SubUnit)
                If IsWindowADPSynced(subWin, ADPSyncLevels.MeasSync) Then

@@ -556,11 +556,11 @@ namespace ZALDETIA.PartsConfigurator
                 // left as set.
                 switch (_dataAccessMode)
                 {
-                    case ConfiguratorDataAccessModes.LocalDBFile:
+                    case ConfiguratorDataAccessModes.Local:
                         m_Remote = false;
                         break;
 
-                    case ConfiguratorDataAccessModes.SQLServer:
+                    case ConfiguratorDataAccessModes.Remote:
                     case ConfiguratorDataAccessModes.ExtendedRepository:
                         m_Remote = true;
                         break;
@@ -1344,10 +1344,10 @@ namespace ZALDETIA.PartsConfigurator
             else
             {
                 // The window was closed without part selection
-                m_iReturnCode = ConfiguratorReturnCode.UserCancelled;
+                m_iReturnCode = ConfiguratorReturnCode.Cancel;
             }
 
-            return m_iReturnCode == ConfiguratorReturnCode.Success;
+            return m_iReturnCode == ConfiguratorReturnCode.Normal;
 
         }
 
@@ -1382,7 +1382,7 @@ namespace ZALDETIA.PartsConfigurator
             }
             else
             {
-                m_iReturnCode = ConfiguratorReturnCode.Success;
+                m_iReturnCode = ConfiguratorReturnCode.Normal;
                 return oLIM;
             }
         }
@@ -1579,14 +1579,14 @@ namespace ZALDETIA.PartsConfigurator
                 Convertor.SyncLineItemMaster(oLIM, oLIMResult, false, m_oAppConfigCP, m_AppConfig, QuoteNoDomain, m_KeepOverRidePricing, m_KeepOverRideCustomerPricing);
 
                 LIM = oLIMResult;
-                m_iReturnCode = ConfiguratorReturnCode.Success;
+                m_iReturnCode = ConfiguratorReturnCode.Normal;
             }
             else
             {
-                m_iReturnCode = ConfiguratorReturnCode.UserCancelled;
+                m_iReturnCode = ConfiguratorReturnCode.Cancel;
             }
 
-            return m_iReturnCode == ConfiguratorReturnCode.Success;
+            return m_iReturnCode == ConfiguratorReturnCode.Normal;
         }
 
         #endregion
@@ -1722,7 +1722,7 @@ namespace ZALDETIA.PartsConfigurator
 
             line = oLIMResult;
 
-            m_iReturnCode = ConfiguratorReturnCode.Success;
+            m_iReturnCode = ConfiguratorReturnCode.Normal;
 
             return true;
         }
@@ -1783,9 +1783,9 @@ namespace ZALDETIA.PartsConfigurator
             int iSKUID = oLIM.ClientSKUID;
 
             int ichecksum;
-            // Success requires both a true return and a Success return code. UpdateLIM reports its
+            // Success requires both a true return and a Normal return code. UpdateLIM reports its
             // own failure through the return code, and this keeps the two in step.
-            bool bRetVal = (UpdateLIM(ref oLIM, false, true, true, out ichecksum) && m_iReturnCode == ConfiguratorReturnCode.Success);
+            bool bRetVal = (UpdateLIM(ref oLIM, false, true, true, out ichecksum) && m_iReturnCode == ConfiguratorReturnCode.Normal);
 
             // Initialize output parameters
             HashCodes = null;
@@ -1883,8 +1883,8 @@ namespace ZALDETIA.PartsConfigurator
             clsLineItemMaster oLIM = new clsLineItemMaster();
             oLIM.LoadSerialization(lom);
             // Defining a SKU makes the conversion skip stock unit data. A configurable part fails
-            // here because its return code is not Success.
-            bool bRetVal = (NewLIM(ref oLIM, null, string.Empty, string.Empty, true) && m_iReturnCode == ConfiguratorReturnCode.Success);
+            // here because its return code is not Normal.
+            bool bRetVal = (NewLIM(ref oLIM, null, string.Empty, string.Empty, true) && m_iReturnCode == ConfiguratorReturnCode.Normal);
             HashCodes = null;
             if (bRetVal)
             {
@@ -1913,7 +1913,7 @@ namespace ZALDETIA.PartsConfigurator
             oLIM.LoadSerialization(lom);
             // The part is rebuilt from the unit configuration in SKU-defining mode before the user
             // edits it.
-            bool bRetVal = (EditLIM(ref oLIM, true, true) && m_iReturnCode == ConfiguratorReturnCode.Success);
+            bool bRetVal = (EditLIM(ref oLIM, true, true) && m_iReturnCode == ConfiguratorReturnCode.Normal);
             HashCodes = null;
             if (bRetVal)
             {

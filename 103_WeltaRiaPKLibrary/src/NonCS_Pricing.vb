@@ -1162,7 +1162,7 @@ Public Class NonCS_Pricing
                     Next
                 Else
                     ' A sub-unit is priced by the frame of its top-level window.
-                    Do While unit.SubUnitType <> SubUnitTypes.None
+                    Do While unit.SubUnitType <> SubUnitTypes.NotSpecified
                         unit = unit.ParentWindow
                     Loop
                     RetVal = CalculateRadiusUnitedInchFrame(unit, PreRoundDir, PreRoundPrecision, PostRoundDir, PostRoundPrecision)
@@ -2201,7 +2201,7 @@ Public Class NonCS_Pricing
                     ' 1-based number is appended, for example " 2".
                     If unit.glass.Count <> 1 Then
                         glassName = String.Empty
-                        If unit.SubUnitType = SubUnitTypes.None Then
+                        If unit.SubUnitType = SubUnitTypes.NotSpecified Then
                             glassName = GetGlassName(unit, unit.glass(i))
                         End If
                         If glassName.Length <> 0 Then
@@ -2215,7 +2215,7 @@ Public Class NonCS_Pricing
 
             ' A sub-unit takes its own name as prefix only when its parent has more than one
             ' sub-unit of the same type.
-            If unit.SubUnitType <> SubUnitTypes.None AndAlso unit.ParentWindow.SubUnits.GetByType(unit.SubUnitType).Count <> 1 Then
+            If unit.SubUnitType <> SubUnitTypes.NotSpecified AndAlso unit.ParentWindow.SubUnits.GetByType(unit.SubUnitType).Count <> 1 Then
                 prefix = unit.SubUnitName & " "
                 pmc.ModNamePrefix = prefix
             End If
@@ -2582,7 +2582,7 @@ Public Class NonCS_Pricing
                 m_SubUnit = Nothing
                 m_Unit = Nothing
                 m_Windowset = m_PMC.ContainingWindowset
-            ElseIf m_PMC.ContainingUnit.SubUnitType = SubUnitTypes.None Then
+            ElseIf m_PMC.ContainingUnit.SubUnitType = SubUnitTypes.NotSpecified Then
                 m_SubUnit = Nothing
                 m_Unit = m_PMC.ContainingUnit
             Else

@@ -513,10 +513,10 @@ namespace ZALDETIA.NonConfiguredParts
                 // but only after _dataAccessMode has already been stored.
                 switch (_dataAccessMode)
                 {
-                    case ConfiguratorDataAccessModes.LocalData:
+                    case ConfiguratorDataAccessModes.Local:
                         this.bRemote = false;
                         break;
-                    case ConfiguratorDataAccessModes.RemoteData:
+                    case ConfiguratorDataAccessModes.Remote:
                     case ConfiguratorDataAccessModes.TestMode:
                         this.bRemote = true;
                         break;
@@ -535,7 +535,7 @@ namespace ZALDETIA.NonConfiguredParts
 
         public ConfiguratorReturnCode ReturnCode
         {
-            get { return ConfiguratorReturnCode.ok; }
+            get { return ConfiguratorReturnCode.Normal; }
         }//endof ReturnCode
         public string ReturnCodeSupplement
         {

@@ -472,7 +472,7 @@ Public Class TripleHung
                 primeGlass.DOSegments.Clear()
                 ' Every pane is stored with this shape, including the arched upper pane; the
                 ' arch lives only in DOSegments.
-                primeGlass.GlassShape = WindowTypes.TransomRectangularWindow
+                primeGlass.GlassShape = WindowTypes.Rectangle
                 primeGlass.StartX = GlassStartX(Pos)
                 primeGlass.StartY = GlassStartY(Pos)
                 primeGlass.Width = GlassEndX(Pos) - GlassStartX(Pos)

@@ -53,7 +53,7 @@ Partial Public Class GP5
             ' changes only the copies. The caller's entries just get Seg and the typed field
             ' filled in to match each other.
             If Not oCompSegs(A).Seg Is Nothing Then
-                If oCompSegs(A).Seg.SegmentType = SegmentTypes.LineSegment Then
+                If oCompSegs(A).Seg.SegmentType = SegmentTypes.Line Then
                     LineSeg = oCompSegs(A).Seg
                     CompSegs(A).LineSeg = New LineSegment( _
                     LineSeg.StartX, LineSeg.StartY, LineSeg.EndX, LineSeg.EndY)
@@ -157,7 +157,7 @@ Partial Public Class GP5
             CompSegs(A).StartCutAngle = -1
             CompSegs(A).EndCutAngle = -1
 
-            If CompSegs(A).Seg.SegmentType = SegmentTypes.LineSegment Then
+            If CompSegs(A).Seg.SegmentType = SegmentTypes.Line Then
                 CompSegs(A).LineSeg = CompSegs(A).Seg
             Else
                 CompSegs(A).RadSeg = CompSegs(A).Seg
@@ -183,8 +183,8 @@ Partial Public Class GP5
 
             newCompSeg = CompSegs(B)
             'two line segments
-            If CompSegs(A).Seg.SegmentType = SegmentTypes.LineSegment And _
-            newCompSeg.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If CompSegs(A).Seg.SegmentType = SegmentTypes.Line And _
+            newCompSeg.Seg.SegmentType = SegmentTypes.Line Then
                 LineSegs(0) = newCompSeg.Seg
                 LineSegs(1) = CompSegs(A).LineSeg
 
@@ -208,10 +208,10 @@ Partial Public Class GP5
                 CompSegs(B).JoineryEndAngle = JoinAngle
 
                 '1 line segment, 1 radius segment
-            ElseIf CompSegs(A).Seg.SegmentType = SegmentTypes.LineSegment Or _
-            newCompSeg.Seg.SegmentType = SegmentTypes.LineSegment Then
+            ElseIf CompSegs(A).Seg.SegmentType = SegmentTypes.Line Or _
+            newCompSeg.Seg.SegmentType = SegmentTypes.Line Then
 
-                If CompSegs(A).Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                If CompSegs(A).Seg.SegmentType = SegmentTypes.Radius Then
                     RadSegs(0) = CompSegs(A).Seg
                     LineSegs(0) = newCompSeg.Seg
                 Else
@@ -222,7 +222,7 @@ Partial Public Class GP5
                 LengthA = Sqrt((LineSegs(0).StartX - LineSegs(0).EndX) ^ 2 + _
                 (LineSegs(0).StartY - LineSegs(0).EndY) ^ 2)
 
-                If CompSegs(A).Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                If CompSegs(A).Seg.SegmentType = SegmentTypes.Radius Then
                     LengthO = Sqrt((RadSegs(0).CenterX - LineSegs(0).EndX) ^ 2 + _
                     (RadSegs(0).CenterY - LineSegs(0).EndY) ^ 2)
                     LengthC = Sqrt((RadSegs(0).CenterX - LineSegs(0).StartX) ^ 2 + _
@@ -295,7 +295,7 @@ Partial Public Class GP5
             CompSeg.StartPoint = InterPt
 
             'if component is a radius...get its start angle
-            If CompSeg.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+            If CompSeg.Seg.SegmentType = SegmentTypes.Radius Then
                 ConnectAngle = GetAngle(CompSeg.RadSeg.CenterX, _
                                         CompSeg.RadSeg.CenterY, _
                                         InterPt.X, InterPt.Y)
@@ -320,7 +320,7 @@ Partial Public Class GP5
             'make this location the new component end point
             CompSeg.EndPoint = InterPt
 
-            If CompSeg.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+            If CompSeg.Seg.SegmentType = SegmentTypes.Radius Then
                 ConnectAngle = GetAngle(CompSeg.RadSeg.CenterX, _
                                         CompSeg.RadSeg.CenterY, _
                                         InterPt.X, InterPt.Y)
@@ -375,7 +375,7 @@ Partial Public Class GP5
                 End If
             End If
 
-            If CompSeg.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If CompSeg.Seg.SegmentType = SegmentTypes.Line Then
                 ConnectAngle = GetAngle(CompSeg.LineSeg)
                 LengthA = Sqrt((CompSeg.EndPoint.X - CompSeg.StartPoint.X) ^ 2 + _
                                (CompSeg.EndPoint.Y - CompSeg.StartPoint.Y) ^ 2)
@@ -412,7 +412,7 @@ Partial Public Class GP5
         '(currently gliflb and provisional head) 
         'has been set to something other than 
         For A = 0 To UBound(CompSegs)
-            If CompSegs(A).Seg.SegmentType = SegmentTypes.LineSegment Then
+            If CompSegs(A).Seg.SegmentType = SegmentTypes.Line Then
                 If CompSegs(A).Orientation = CSOrientation.Head Then
                     ' A Head line whose end X values are within 1/32 (0.03125) is treated as
                     ' vertical. It becomes LeftSide when it runs upward in Y and RightSide
@@ -427,7 +427,7 @@ Partial Public Class GP5
                         End If
                     End If
                 End If
-            ElseIf CompSegs(A).Seg.SegmentType = SegmentTypes.RadiusSegment Then
+            ElseIf CompSegs(A).Seg.SegmentType = SegmentTypes.Radius Then
                 ' An arc with no orientation becomes Head.
                 If CompSegs(A).Orientation = CSOrientation.None Then
                     CompSegs(A).Orientation = CSOrientation.Head

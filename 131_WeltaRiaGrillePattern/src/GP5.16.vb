@@ -36,13 +36,13 @@ Partial Public Class GP5
 
         '1.  Get line segment that shares point with other segment
         '   And curve point that is on line segment
-        If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment Or _
-            oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+        If oCompSeg1.Seg.SegmentType = SegmentTypes.Line Or _
+            oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
             ' For oCompSeg1 the candidate joint point is the line's start. For an arc it is the
             ' point at StartAngle + EndAngle, so EndAngle is added as a sweep to reach the far
             ' end. Example: center (0,0), radius 10, StartAngle 0 and EndAngle PI/2 give about
             ' (0,10).
-            If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oCompSeg1.Seg.SegmentType = SegmentTypes.Line Then
                 ConnectionX = oCompSeg1.LineSeg.StartX
                 ConnectionY = oCompSeg1.LineSeg.StartY
             Else
@@ -54,7 +54,7 @@ Partial Public Class GP5
             ' For oCompSeg2 the candidate is the line's end, or the arc's point at StartAngle
             ' alone. The test below therefore asks whether oCompSeg1's start meets oCompSeg2's
             ' end.
-            If oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
                 ConnectionX2 = oCompSeg2.LineSeg.EndX
                 ConnectionY2 = oCompSeg2.LineSeg.EndY
             Else
@@ -73,7 +73,7 @@ Partial Public Class GP5
                 ConnectionAngle = oCompSeg1.JoineryEndAngle
             End If
 
-        ElseIf oCompSeg1.Seg.SegmentType <> SegmentTypes.LineSegment AndAlso oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+        ElseIf oCompSeg1.Seg.SegmentType <> SegmentTypes.Line AndAlso oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
         End If
 
         ' A segment with no orientation gets SillO for both sizes and skips the construction
@@ -192,7 +192,7 @@ Partial Public Class GP5
                         ' Two lines use the PolyPointSill setting, and anything with an arc uses
                         ' RadEyeSill. LapSideThrough has no case here, so that setting returns 0
                         ' for both sizes.
-                        If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+                        If oCompSeg1.Seg.SegmentType = SegmentTypes.Line And oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
                             ConstructionType = CSettings.PolyPointSill
                         Else
                             ConstructionType = CSettings.RadEyeSill
@@ -395,7 +395,7 @@ Partial Public Class GP5
                         ' Rectangular only when the angle is within the right-angle band and both
                         ' segments are lines. A right angle involving an arc falls through to the
                         ' strict greater-than test below.
-                        If ConnectionAngle + 0.03125 > Math.PI / 2 And ConnectionAngle - 0.03125 < Math.PI / 2 And oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+                        If ConnectionAngle + 0.03125 > Math.PI / 2 And ConnectionAngle - 0.03125 < Math.PI / 2 And oCompSeg1.Seg.SegmentType = SegmentTypes.Line And oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
                             'if rect And both linegments
                             ConstructionType = CSettings.RectHead
                             Select Case ConstructionType
@@ -427,7 +427,7 @@ Partial Public Class GP5
                         ElseIf ConnectionAngle > Math.PI / 2 Then 'Post Orientation
                             ' The type chosen here is replaced by Miter for an arc near a
                             ' straight, 180 degree joint.
-                            If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                            If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                 ConstructionType = CSettings.RadExtEyeSide
                             Else
                                 ConstructionType = CSettings.PolyTrapSSide
@@ -435,8 +435,8 @@ Partial Public Class GP5
                             ' Applies when an arc is involved and the angle is within 0.03125 of
                             ' PI. This test uses the tolerance, while the head-first branch
                             ' further down compares to PI exactly.
-                            If (oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or _
-                                oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment) And _
+                            If (oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or _
+                                oCompSeg2.Seg.SegmentType = SegmentTypes.Radius) And _
                                 ConnectionAngle + 0.03125 > Math.PI And _
                                 ConnectionAngle - 0.03125 < Math.PI Then
                                 Dim SideSize As Single
@@ -499,7 +499,7 @@ Partial Public Class GP5
                             ' Reached for angles not above PI/2 that missed the rectangular test.
                             ' This includes arcs near a right angle and arc pairs whose angle
                             ' stayed 0.
-                            If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                            If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                 ConstructionType = CSettings.RadQEyeTSide
                             Else
                                 ConstructionType = CSettings.PolyTrapTSide
@@ -652,7 +652,7 @@ Partial Public Class GP5
                     Case CSOrientation.Sill
                         ' The arc test runs before the angle test, so any arc takes RadEyeSill
                         ' even at a right angle.
-                        If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                        If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                             ConstructionType = CSettings.RadEyeSill
                         ElseIf ConnectionAngle + 0.03125 > Math.PI / 2 And ConnectionAngle - 0.03125 < Math.PI / 2 Then
                             ConstructionType = CSettings.RectSill
@@ -683,7 +683,7 @@ Partial Public Class GP5
                         '   RadQEye Post Orient 12
                     Case CSOrientation.LeftSide, CSOrientation.RightSide
                         ' Same rectangle test as the side-first case, with the head as Size(0).
-                        If ConnectionAngle + 0.03125 > Math.PI / 2 And ConnectionAngle - 0.03125 < Math.PI / 2 And oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+                        If ConnectionAngle + 0.03125 > Math.PI / 2 And ConnectionAngle - 0.03125 < Math.PI / 2 And oCompSeg1.Seg.SegmentType = SegmentTypes.Line And oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
                             ' Both laps keep HeadO alone, Miter adds HeadT, and LapSillThrough
                             ' returns 0.
                             ConstructionType = CSettings.RectHead
@@ -712,14 +712,14 @@ Partial Public Class GP5
                                     End If
                             End Select
                         ElseIf (ConnectionAngle > Math.PI / 2) Then 'Post Orientation
-                            If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                            If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                 ConstructionType = CSettings.RadExtEyeSide
                             Else
                                 ConstructionType = CSettings.PolyTrapSSide
                             End If
                             ' Arc pairs in the post orientation size the head with HeadT in every
                             ' case. In the line-only branch below, the laps use HeadO alone.
-                            If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                            If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                 Select Case ConstructionType
                                     'OrientationS
                                     Case GP5.ConstructionType.LapHeadThrough
@@ -800,7 +800,7 @@ Partial Public Class GP5
                         Else ' Tee above
                             ' Same T-orientation choice as the side-first case, but here the head
                             ' size always includes HeadT.
-                            If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                            If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                                 ConstructionType = CSettings.RadQEyeTSide
                             Else
                                 ConstructionType = CSettings.PolyTrapTSide
@@ -837,7 +837,7 @@ Partial Public Class GP5
                         ConstructionType = GP5.ConstructionType.Miter
                         ' When an arc is involved, both sizes are the full head; two lines give
                         ' HeadO alone.
-                        If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                        If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                             Size(0) = CSettings.HeadO + CSettings.HeadT
                             Size(1) = CSettings.HeadO + CSettings.HeadT
                         Else
@@ -848,7 +848,7 @@ Partial Public Class GP5
                     Case CSOrientation.RightStepHead
                         'no way this one happens
                         ConstructionType = GP5.ConstructionType.Miter
-                        If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                        If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                             Size(0) = CSettings.HeadO + CSettings.HeadT
                             Size(1) = CSettings.HeadO + CSettings.HeadT
                         Else
@@ -859,8 +859,8 @@ Partial Public Class GP5
                         ' Both arcs. The next test compares angles for exact equality: one arc's
                         ' start equals the other's StartAngle + EndAngle, so they join end to
                         ' start into one curve. No construction type is set on that path.
-                        If oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment And _
-                            oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                        If oCompSeg1.Seg.SegmentType = SegmentTypes.Radius And _
+                            oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                             If oCompSeg1.RadSeg.StartAngle = oCompSeg2.RadSeg.StartAngle + oCompSeg2.RadSeg.EndAngle Or _
                                 oCompSeg1.RadSeg.StartAngle + oCompSeg1.RadSeg.EndAngle = oCompSeg2.RadSeg.StartAngle Then
                                 ' it became a full circle
@@ -890,7 +890,7 @@ Partial Public Class GP5
                                         Size(1) = CSettings.HeadO + CSettings.HeadT
                                 End Select
                             End If  ' see if circles are one larger circle case
-                        ElseIf oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment Or oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+                        ElseIf oCompSeg1.Seg.SegmentType = SegmentTypes.Radius Or oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
                             ' Only one segment is an arc here: both sizes are the full head, and
                             ' no construction type is set.
                             Size(0) = CSettings.HeadO + CSettings.HeadT
@@ -946,7 +946,7 @@ Partial Public Class GP5
         End If
         ' Two lines take their cut from the connection angle, two arcs zero one end, and a line
         ' meeting an arc derives the cut from GetConnectionLoc points.
-        If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment And oCompSeg2.Seg.SegmentType = SegmentTypes.LineSegment Then
+        If oCompSeg1.Seg.SegmentType = SegmentTypes.Line And oCompSeg2.Seg.SegmentType = SegmentTypes.Line Then
             'set special cuts for miter, lap, or butt joint
 
             If ConstructionType = GP5.ConstructionType.Miter Then
@@ -986,8 +986,8 @@ Partial Public Class GP5
                     oCompSeg1.EndCutAngle = Math.Abs(ConnectionAngle - Math.PI / 2)
                 End If
             End If
-        ElseIf oCompSeg1.Seg.SegmentType = SegmentTypes.RadiusSegment And _
-               oCompSeg2.Seg.SegmentType = SegmentTypes.RadiusSegment Then
+        ElseIf oCompSeg1.Seg.SegmentType = SegmentTypes.Radius And _
+               oCompSeg2.Seg.SegmentType = SegmentTypes.Radius Then
             ' Two arcs: only oCompSeg1 is written. A StartCutAngle below 0 is read as the start
             ' still being open, so the start is set to 0; otherwise the end is set to 0.
             If oCompSeg1.StartCutAngle >= 0 Then
@@ -1008,7 +1008,7 @@ Partial Public Class GP5
             Dim CompSegI As CompSegment
             Dim CompSegR As CompSegment
             ' if the first one is a line
-            If oCompSeg1.Seg.SegmentType = SegmentTypes.LineSegment Then
+            If oCompSeg1.Seg.SegmentType = SegmentTypes.Line Then
                 CompSegI = oCompSeg1
                 CompSegR = oCompSeg2
                 ' in C once also checked break type, but don't need that since don't have half line.

@@ -526,7 +526,7 @@ Partial Public Class GP5
                 End Select
 
             ' Every segment of these shapes is treated as head, whatever the count.
-            Case WindowTypes.CASEMENT, WindowTypes.PICWINDOW, WindowTypes.TWOPIECE, WindowTypes.VULCMR
+            Case WindowTypes.Rectangle, WindowTypes.PICWINDOW, WindowTypes.TWOPIECE, WindowTypes.VULCMR
                 For i As Integer = 0 To UBound(segA)
                     segA(i).Orientation = CSOrientation.Head
                 Next

@@ -234,7 +234,7 @@ namespace WeltaRia.DECGraphic
             int treeNodeId = -1;
             if (answerControl.Question.TreeNode != null
                 && answerControl.Question.TreeNode.NodeType == TreeNodeType.Dimension
-                && answerControl.AnswerTag.TreeNode.NodeType == TreeNodeType.Series)
+                && answerControl.AnswerTag.TreeNode.NodeType == TreeNodeType.SeriesFamily)
             {
                 treeNodeId = answerControl.Question.TreeNode.ID;
             }

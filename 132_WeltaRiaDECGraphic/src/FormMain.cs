@@ -113,9 +113,9 @@ namespace WeltaRia.DECGraphic
 			hpHelpProvider.SetHelpKeyword(this, HELP_FILE_TOPIC);
 
 			//Hardcode the tags
-			miDefaultAcceptClose.Tag = ApplicationPrefs.DECAcceptActions.CancelAndClose;
-			miDefaultAcceptCopy.Tag = ApplicationPrefs.DECAcceptActions.CancelAndCloseCopy;
-			miDefaultAcceptNew.Tag = ApplicationPrefs.DECAcceptActions.CancelAndCloseNew;
+			miDefaultAcceptClose.Tag = ApplicationPrefs.DECAcceptActions.AcceptClose;
+			miDefaultAcceptCopy.Tag = ApplicationPrefs.DECAcceptActions.AcceptCopy;
+			miDefaultAcceptNew.Tag = ApplicationPrefs.DECAcceptActions.AcceptNew;
 
             m_oBusinessLogicDEC = new WeltaRia.BusinessLogic.BusinessLogicDEC(oConfigApp, false);
 
@@ -314,7 +314,7 @@ namespace WeltaRia.DECGraphic
             if (this.m_oAppPrefs.HasDECFormSettings)
             {
 				//Saved layout, or default.
-                if (this.m_oAppPrefs.DECLayout == ApplicationPrefs.DECFormLayouts.NewThreeColumns
+                if (this.m_oAppPrefs.DECLayout == ApplicationPrefs.DECFormLayouts.Graphical
                     || this.m_oAppPrefs.DECLayout == ApplicationPrefs.DECFormLayouts.Unknown)
                 {
 					SetCurrentDECAcceptAction(m_oAppPrefs.DECDefaultAcceptAction);
@@ -627,13 +627,13 @@ namespace WeltaRia.DECGraphic
         {
             switch (m_oDECConfiguration.AppConfig.NoUnAnsweredIndication)
             {
-                case NoUnAnsweredIndications.ClearQuestions:
+                case NoUnAnsweredIndications.ClearQuestionFocus:
                     {
                         this.questionGroupPropListControl1.ClearSelectedProperty();
                         this.unitAndPricingControl1.FocusOnUnitTree();
                         break;
                     }
-                case NoUnAnsweredIndications.LatestUnit:
+                case NoUnAnsweredIndications.SelectFirstWindowSet:
                     {
                         // Each indication checks that there is a windowset or mull group before
                         // selecting it, so an empty group only leaves the selection as it is.
@@ -648,7 +648,7 @@ namespace WeltaRia.DECGraphic
                         }
                         break;
                     }
-                case NoUnAnsweredIndications.LatestMull:
+                case NoUnAnsweredIndications.SelectFirstWrapping:
                     {
                         if (this.m_oDECConfiguration.WindowGroup != null
                             && this.m_oDECConfiguration.WindowGroup.mullWindowGroups != null
@@ -661,7 +661,7 @@ namespace WeltaRia.DECGraphic
                         }
                         break;
                     }
-                case NoUnAnsweredIndications.All:
+                case NoUnAnsweredIndications.SelectAllUnits:
                     {
                         if (this.m_oDECConfiguration.WindowGroup != null
                             && this.m_oDECConfiguration.WindowGroup.WindowSets != null
@@ -875,13 +875,13 @@ namespace WeltaRia.DECGraphic
             get
             {
                 // A Cancel close whose result was never set to anything else, or whose Closing
-                // handler forced it to Cancel, is reported as CancelWindowSet. Any other stored
+                // handler forced it to Cancel, is reported as Cancel. Any other stored
                 // result, such as a product-line switch, is passed on unchanged.
                 if (this.DialogResult == System.Windows.Forms.DialogResult.Cancel)
                 {
                     if (this.m_eDecResult == WeltaRia.DEC.DecDialogResults.Cancel)
                     {
-                        return DecDialogResults.CancelWindowSet;
+                        return DecDialogResults.Cancel;
                     }
                     else
                     {
@@ -1103,7 +1103,7 @@ namespace WeltaRia.DECGraphic
 			// The last windowset decides whether Add can stack; this indexes WindowSets.Count - 1,
 			// so the group must hold at least one windowset whenever CheckButtons runs.
 			AWindowset Ws = this.m_oDECConfiguration.WindowGroup.WindowSets[this.m_oDECConfiguration.WindowGroup.WindowSets.Count - 1];
-			if (this.m_oDECConfiguration.WindowGroup.MullingWorkflow == MullingWorkflows.WorkflowChosen_Mull || this.m_oDECConfiguration.WindowGroup.MullingWorkflow == MullingWorkflows.WorkflowChosen_FirstTime)
+			if (this.m_oDECConfiguration.WindowGroup.MullingWorkflow == MullingWorkflows.CustomMullingGrid || this.m_oDECConfiguration.WindowGroup.MullingWorkflow == MullingWorkflows.WorkflowChosen_FirstTime)
 			{
                 unitAndPricingControl1.EnableDeleteButton(false);
 			}
@@ -1121,11 +1121,11 @@ namespace WeltaRia.DECGraphic
             string AddToolTip = null;
             // Add is disabled while a mull workflow is in progress, while adding a standard, or
             // while the drawing is rotated.
-            if (this.m_oDECConfiguration.WindowGroup.MullingWorkflow == MullingWorkflows.WorkflowChosen_Mull || this.m_oDECConfiguration.WindowGroup.MullingWorkflow == MullingWorkflows.WorkflowChosen_FirstTime || this.m_oDECConfiguration.AddingStandard || this.m_oDECConfiguration.AddingWindowsetStandard || this.drawControl1.IsImageRotated)
+            if (this.m_oDECConfiguration.WindowGroup.MullingWorkflow == MullingWorkflows.CustomMullingGrid || this.m_oDECConfiguration.WindowGroup.MullingWorkflow == MullingWorkflows.WorkflowChosen_FirstTime || this.m_oDECConfiguration.AddingStandard || this.m_oDECConfiguration.AddingWindowsetStandard || this.drawControl1.IsImageRotated)
             {
                 enableAddButton = false;
             }
-            else if (GetWorkflowForAddButton() == MullingWorkflows.WorkflowChosen_SideBySide) // Side by side is the easiest check, do it first.
+            else if (GetWorkflowForAddButton() == MullingWorkflows.AddSideBySide) // Side by side is the easiest check, do it first.
             {
                 AddToolTip = DecGraphicResources.Strings.MullNewUnit;
                 enableAddButton = true;
@@ -1813,7 +1813,7 @@ namespace WeltaRia.DECGraphic
             string warning = DecGraphicResources.Strings.ThisWillDisplayThePartsFor + WindowPartName + DecGraphicResources.Strings.TheConfigurationYouHaveEnteredWillBeDiscardedContinue;
 			if (System.Windows.Forms.DialogResult.Yes == MessageBox.Show(warning, this.Text, MessageBoxButtons.YesNo ))
 			{
-				this.m_eDecResult = DecDialogResults.SwitchProductLineID;
+				this.m_eDecResult = DecDialogResults.SwitchConfigurator;
 				// Builds the switch code from the tree and windowset IDs. For example TreeID 12
 				// and WSID 7 give "TREEID12|WSID7". The caller reads it through QuickCodeForSwitch
 				// together with TypeForSwitch.
@@ -1904,7 +1904,7 @@ namespace WeltaRia.DECGraphic
             Cursor.Current = Cursors.WaitCursor;
             try
             {
-                if (this.m_oDECConfiguration.WindowGroup.MullingWorkflow == MullingWorkflows.WorkflowChosen_Mull)
+                if (this.m_oDECConfiguration.WindowGroup.MullingWorkflow == MullingWorkflows.CustomMullingGrid)
                 {
                     // In the mull workflow, changing units means rebuilding the side-by-side
                     // layout, which resets every answered question, so the user must confirm
@@ -1969,7 +1969,7 @@ namespace WeltaRia.DECGraphic
                                 this.m_oDECConfiguration.AppConfig.CustomDimensionNameHeight,
                                 bAllowSyncingByCallWidth,
                                 bAllowSyncingByCallHeight,
-                                SynchronizationContext.ReplaceExistingQuestions);                            
+                                SynchronizationContext.ChangeWindowset);                            
                             
                             unitAndPricingControl1.ClearSelections();
                             m_oDECConfiguration.WindowGroup.ChangingUnit = false;
@@ -2011,9 +2011,9 @@ namespace WeltaRia.DECGraphic
                 m_oAppPrefs.SplitterContainerLimitsPos = this.splitContainerLimits.SplitterDistance;
                 m_oAppPrefs.SplitterContainerTopPos = this.splitContainerAll.SplitterDistance;
                 m_oAppPrefs.HasDECFormSettings = true;
-                // The layout is always saved as NewThreeColumns. The constructor applies saved
+                // The layout is always saved as Graphical. The constructor applies saved
                 // settings only for this layout or for Unknown.
-                m_oAppPrefs.DECLayout = ApplicationPrefs.DECFormLayouts.NewThreeColumns;
+                m_oAppPrefs.DECLayout = ApplicationPrefs.DECFormLayouts.Graphical;
                 m_oAppPrefs.ShowSimpleUnitDimensions = this.m_bShowSimpleUnitDimensions;
 				m_oAppPrefs.UpdatePreferencesOnAccept = chkUpdatePreferences.Checked;
                 m_oAppPrefs.Save();
@@ -2106,7 +2106,7 @@ namespace WeltaRia.DECGraphic
             else if (this.DialogResult == System.Windows.Forms.DialogResult.OK && m_eDecResult == DecDialogResults.Accept)
             {
                 // The finish time and brand are recorded only for a plain Accept;
-                // AcceptOpenNewUnit and AcceptOpenCopyUnit are set after DoAccept and do not match
+                // AcceptNew and AcceptCopy are set after DoAccept and do not match
                 // here.
                 m_oDECConfiguration.ConfigurationSessionPerformanceInfo.ConfigurationFinishedTime = DateTime.Now;
                 m_oDECConfiguration.ConfigurationSessionPerformanceInfo.BrandID = m_oDECConfiguration.WindowGroup.DataAccess.CurrentBrandID;
@@ -2128,8 +2128,8 @@ namespace WeltaRia.DECGraphic
                 // For groups on the older start-Y version, or for side-by-side groups, a unit
                 // mulled on two opposite sides cannot be deleted, since removing it would split
                 // the group.
-                if (this.m_oDECConfiguration.WindowGroup.CalculateStartYsVersion == CalculateStartYsVersions.PriorTo25Aug2008 
-                    || this.m_oDECConfiguration.WindowGroup.MullingWorkflow == MullingWorkflows.WorkflowChosen_SideBySide)
+                if (this.m_oDECConfiguration.WindowGroup.CalculateStartYsVersion == CalculateStartYsVersions.Original 
+                    || this.m_oDECConfiguration.WindowGroup.MullingWorkflow == MullingWorkflows.AddSideBySide)
                 {
                     if (ws.LeftMulls.Count != 0 && ws.RightMulls.Count != 0)
                     {
@@ -2193,7 +2193,7 @@ namespace WeltaRia.DECGraphic
                 MullingWorkflows Workflow = GetWorkflowForAddButton();
                 AWindowset rcwsAnchored = null;
 
-                if (Workflow == MullingWorkflows.WorkflowChosen_SideBySide)
+                if (Workflow == MullingWorkflows.AddSideBySide)
                 {
                     rcwsAnchored = FormChooseMullingOptions.AddUnitSideBySide(m_oDECConfiguration.WindowGroup, this, this.m_oDECConfiguration.NumericDisplayParameters, this.m_oDECConfiguration.AppConfig, m_oAppPrefs, m_oConfigApp, this.Icon);
                 }
@@ -2262,12 +2262,12 @@ namespace WeltaRia.DECGraphic
             // A group with one windowset, or with no workflow chosen yet, decides its workflow
             // here. It defaults to Step (stacking) and becomes side-by-side only when custom
             // mulled units are allowed, the start-Y version is known and AddSideBySide is set.
-            if (this.m_oDECConfiguration.WindowGroup.WindowSets.Count == 1 || this.m_oDECConfiguration.WindowGroup.MullingWorkflow == MullingWorkflows.WorkflowNotChosen)
+            if (this.m_oDECConfiguration.WindowGroup.WindowSets.Count == 1 || this.m_oDECConfiguration.WindowGroup.MullingWorkflow == MullingWorkflows.NotSet)
             {
-                Workflow = MullingWorkflows.WorkflowChosen_Step;
-                if (this.m_bCreateCustomMulledUnit && this.m_oDECConfiguration.WindowGroup.CalculateStartYsVersion != CalculateStartYsVersions.Unknown && this.m_oDECConfiguration.AppConfig.AddSideBySide)
+                Workflow = MullingWorkflows.StandardStacking;
+                if (this.m_bCreateCustomMulledUnit && this.m_oDECConfiguration.WindowGroup.CalculateStartYsVersion != CalculateStartYsVersions.None && this.m_oDECConfiguration.AppConfig.AddSideBySide)
                 {
-                    Workflow = MullingWorkflows.WorkflowChosen_SideBySide;
+                    Workflow = MullingWorkflows.AddSideBySide;
                 }
             }
 
@@ -2287,14 +2287,14 @@ namespace WeltaRia.DECGraphic
 			// The result is changed only if DoAccept succeeded. A failed accept leaves the earlier
 			// result alone.
 			if (m_eDecResult == DecDialogResults.Accept)
-				m_eDecResult = DecDialogResults.AcceptOpenNewUnit;
+				m_eDecResult = DecDialogResults.AcceptNew;
         }
 
         private void miAcceptCopy_Click(object sender, EventArgs e)
         {
             this.DoAccept();
 			if (m_eDecResult == DecDialogResults.Accept)
-				m_eDecResult = DecDialogResults.AcceptOpenCopyUnit;
+				m_eDecResult = DecDialogResults.AcceptCopy;
         }
 
         private void miDefaultAcceptOption_Click(object sender, System.EventArgs e)
@@ -2317,11 +2317,11 @@ namespace WeltaRia.DECGraphic
             {
                 if (miDefaultAcceptNew.Checked)
                 {
-                    m_eDecResult = DecDialogResults.AcceptOpenNewUnit;
+                    m_eDecResult = DecDialogResults.AcceptNew;
                 }
                 else if (miDefaultAcceptCopy.Checked)
                 {
-                    m_eDecResult = DecDialogResults.AcceptOpenCopyUnit;
+                    m_eDecResult = DecDialogResults.AcceptCopy;
                 }
             }
         }
@@ -2818,26 +2818,26 @@ namespace WeltaRia.DECGraphic
             
 			if (miDefaultAcceptNew.Checked)
 			{
-                accActCopyCheck = ApplicationPrefs.DECAcceptActions.CancelAndCloseNew;
+                accActCopyCheck = ApplicationPrefs.DECAcceptActions.AcceptNew;
 			}
 			else if (miDefaultAcceptCopy.Checked)
 			{
-				accActCopyCheck = ApplicationPrefs.DECAcceptActions.CancelAndCloseCopy;
+				accActCopyCheck = ApplicationPrefs.DECAcceptActions.AcceptCopy;
 			}
 			else //Accept Only.
 			{
-				accActCopyCheck = ApplicationPrefs.DECAcceptActions.CancelAndClose;
+				accActCopyCheck = ApplicationPrefs.DECAcceptActions.AcceptClose;
 			}
 			return accActCopyCheck;
 		}
 
 		private void SetCurrentDECAcceptAction(ApplicationPrefs.DECAcceptActions AcceptAction)
         {
-			bool bOpenNew = AcceptAction == ApplicationPrefs.DECAcceptActions.CancelAndCloseNew;
+			bool bOpenNew = AcceptAction == ApplicationPrefs.DECAcceptActions.AcceptNew;
             // Any value other than New or Copy counts as plain accept-and-close, so exactly one
             // item stays checked.
-            bool bOpenAndClose = AcceptAction != ApplicationPrefs.DECAcceptActions.CancelAndCloseNew && AcceptAction != ApplicationPrefs.DECAcceptActions.CancelAndCloseCopy;
-            bool bOpenAndCloseCopy = AcceptAction == ApplicationPrefs.DECAcceptActions.CancelAndCloseCopy;
+            bool bOpenAndClose = AcceptAction != ApplicationPrefs.DECAcceptActions.AcceptNew && AcceptAction != ApplicationPrefs.DECAcceptActions.AcceptCopy;
+            bool bOpenAndCloseCopy = AcceptAction == ApplicationPrefs.DECAcceptActions.AcceptCopy;
 
             miDefaultAcceptClose.Checked = bOpenAndClose;
             miDefaultAcceptCopy.Checked = bOpenAndCloseCopy;

@@ -332,15 +332,15 @@ namespace WeltaRia.DECGraphic
                 // every other column gets one in GenerateColumns.
                 switch (((PerformanceRatingDefinition)col.Tag).Visibility)
                 {
-                    case PerformanceRatingDefinitionVisibility.Show:
+                    case PerformanceRatingDefinitionVisibility.Always:
                         col.Visible = true;
                         continue;
-                    case PerformanceRatingDefinitionVisibility.Hide:
+                    case PerformanceRatingDefinitionVisibility.Never:
                         col.Visible = false;
                         continue;
                     // Shown here regardless of content; SetColumnVisibility decides the final
                     // state once values are in place.
-                    case PerformanceRatingDefinitionVisibility.Optional:
+                    case PerformanceRatingDefinitionVisibility.OnValue:
                         col.Visible = true;
                         continue;
                 }
@@ -527,7 +527,7 @@ namespace WeltaRia.DECGraphic
 
             // A plain unit always gets a row; a sub-unit gets one only when it has rating values.
             // IsWindowRepersentedCorrectly applies the same rule, and the two must stay in step.
-            if (oWindow.SubUnitType == SubUnitTypes.None)
+            if (oWindow.SubUnitType == SubUnitTypes.NotSpecified)
             {
                 ShouldDisplay = true;
             }
@@ -767,13 +767,13 @@ namespace WeltaRia.DECGraphic
 
                 switch (oPRDef.Visibility)
                 {
-                    case PerformanceRatingDefinitionVisibility.Show:
+                    case PerformanceRatingDefinitionVisibility.Always:
                         Col.Visible = true;
                         continue;
-                    case PerformanceRatingDefinitionVisibility.Hide:
+                    case PerformanceRatingDefinitionVisibility.Never:
                         Col.Visible = false;
                         continue;
-                    case PerformanceRatingDefinitionVisibility.Optional:
+                    case PerformanceRatingDefinitionVisibility.OnValue:
                         Col.Visible = this.ColumnContainsValue(oPRDef, Col);
                         continue;
                 }
@@ -866,7 +866,7 @@ namespace WeltaRia.DECGraphic
         {
             string DisplayName = String.Empty;
 
-            if (window.SubUnitType == SubUnitTypes.None)
+            if (window.SubUnitType == SubUnitTypes.NotSpecified)
             {
                 DisplayName = "Unit " + Count.ToString();
             }
@@ -1149,7 +1149,7 @@ namespace WeltaRia.DECGraphic
         {
             // Walks up the parents until it reaches a plain unit or one shown separately. It
             // returns null if the chain ends first.
-            if (window.SubUnitType == SubUnitTypes.None || window.SubUnitShownSeparate == true)
+            if (window.SubUnitType == SubUnitTypes.NotSpecified || window.SubUnitShownSeparate == true)
             {
                 return window;
             }
@@ -1232,7 +1232,7 @@ namespace WeltaRia.DECGraphic
         {
             bool Result = true;
 
-            if (window.SubUnitType == SubUnitTypes.None)
+            if (window.SubUnitType == SubUnitTypes.NotSpecified)
             {
                 if (this.m_lsRepersentedGuids.Contains(window.ID) == false)
                 {

@@ -581,7 +581,7 @@ namespace WeltaRia.DECGraphic
                                 }
                                 BitmapImage brandOrSeriesImage = null;
 
-                                if (Configuration.ConfiguratorAppConfig.ProductSearchImageDisplayType == ProductSearchImageDisplayTypes.BrandImage)
+                                if (Configuration.ConfiguratorAppConfig.ProductSearchImageDisplayType == ProductSearchImageDisplayTypes.Brand)
                                 {
                                     if (m_oBrandImages == null)
                                     {
@@ -598,7 +598,7 @@ namespace WeltaRia.DECGraphic
                                     }
                                 }
 
-                                if (Configuration.ConfiguratorAppConfig.ProductSearchImageDisplayType == ProductSearchImageDisplayTypes.SeriesImage)
+                                if (Configuration.ConfiguratorAppConfig.ProductSearchImageDisplayType == ProductSearchImageDisplayTypes.Series)
                                 {
                                     if (m_oSeriesImages == null)
                                     {

@@ -388,7 +388,7 @@ namespace WeltaRia.DECGraphic
             {
                 ParentForm.ConfiguratorPreferences.CombinedTabsHeight = rowTabs.ActualHeight;
             }
-            ParentForm.ConfiguratorPreferences.DECLayout = ApplicationPrefs.DECFormLayouts.Combined;
+            ParentForm.ConfiguratorPreferences.DECLayout = ApplicationPrefs.DECFormLayouts.CombinedProductSelectionAndDEC;
 
             ParentForm.ConfiguratorPreferences.CombinedLeftSideWidth = colLeftSide.ActualWidth;
             ParentForm.ConfiguratorPreferences.CombinedRightSideWidth = colRightSide.ActualWidth;

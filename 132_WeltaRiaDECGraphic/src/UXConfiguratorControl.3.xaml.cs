@@ -493,7 +493,7 @@ namespace WeltaRia.DECGraphic
                                     }
                                 product_tree_image_data.ImageRelativePath = parts_node.ImageRelativePath;
 
-                                product_tree_image_data.Type = ParaData.ProductTreeImageType.Parts;
+                                product_tree_image_data.Type = ParaData.ProductTreeImageType.PartTreeNode;
 
                                 AnswerControlWPF oAnswerCtrlWPF = CreateAnswerControl(QuestionInformation, false);
 

@@ -629,7 +629,7 @@ namespace WeltaRia.DECGraphic
 			//putting this in
 			if (SelectedQuestion != null && SelectedQuestion.QuestionInfo.TreeNode != null
 				&& (SelectedQuestion.QuestionInfo.TreeNode.NodeType == TreeNodeType.Window ||
-				SelectedQuestion.QuestionInfo.TreeNode.NodeType == TreeNodeType.WindowSet))
+				SelectedQuestion.QuestionInfo.TreeNode.NodeType == TreeNodeType.Windowset))
 			{
 				// Quick codes are reloaded only before any mulls exist and outside nomenclature
 				// mode. This keeps them matched to the series now chosen.
@@ -743,7 +743,7 @@ namespace WeltaRia.DECGraphic
 
 				else if (oSource.AnswerTag.TreeNode != null ||
 					((oSource.AnswerTag.ProductTreeImageKind.HasValue &&
-					oSource.AnswerTag.ProductTreeImageKind.Value == ProductTreeImageType.Series) ||
+					oSource.AnswerTag.ProductTreeImageKind.Value == ProductTreeImageType.SeriesFamily) ||
 					SelectedQuestion.QuestionInfo.QuestionClass == QuestionClass.Style ||
 					SelectedQuestion.QuestionInfo.QuestionClass == QuestionClass.Coverage_Product ||
 					SelectedQuestion.QuestionInfo.QuestionClass == QuestionClass.Cascade_Product ||

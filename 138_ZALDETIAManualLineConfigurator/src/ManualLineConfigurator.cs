@@ -934,7 +934,7 @@ namespace ZALDETIA.ManualLineConfigurator
         {
             get
             {
-                return ConfiguratorReturnCode.NoError;
+                return ConfiguratorReturnCode.Normal;
             }
         }
 

@@ -215,7 +215,7 @@ Partial Public Class NonCS_DrawingLogic
             Case SubUnitTypes.Panel, SubUnitTypes.MovablePanel
                 Dim panel As New PanelDrawingSettings(sourceWindow)
                 Dim moveOperator As AWindow = sourceWindow
-                While moveOperator.SubUnitType <> SubUnitTypes.Unit OrElse moveOperator Is Nothing
+                While moveOperator.SubUnitType <> SubUnitTypes.NotSpecified OrElse moveOperator Is Nothing
                     moveOperator = moveOperator.ParentWindow
                 End While
                 'get the position
@@ -232,7 +232,7 @@ Partial Public Class NonCS_DrawingLogic
                 End If
                 GetPanelOperation(moveOperator, idx, panel)
                 retVal.Add(panel)
-            Case SubUnitTypes.Unit
+            Case SubUnitTypes.NotSpecified
                 ' A unit is split into side-by-side panels only when no Panel or MovablePanel
                 ' exists in its subtree. Otherwise those sub-units supply the panels through the
                 ' recursion below.
@@ -289,7 +289,7 @@ Partial Public Class NonCS_DrawingLogic
         If panelIndex < 0 Then Exit Sub
         Dim runner As AWindow = sourceWindow
 
-        While runner.SubUnitType <> SubUnitTypes.Unit OrElse runner Is Nothing
+        While runner.SubUnitType <> SubUnitTypes.NotSpecified OrElse runner Is Nothing
             runner = runner.ParentWindow
         End While
 

@@ -496,7 +496,7 @@ Partial Public Class NonCS_DrawingLogic
 
         ' Find the window holding the questions
         oSubunit = sourceWindow
-        Do While oSubunit.SubUnitType <> SubUnitTypes.NotSet OrElse oSubunit Is Nothing
+        Do While oSubunit.SubUnitType <> SubUnitTypes.NotSpecified OrElse oSubunit Is Nothing
             oSubunit = oSubunit.ParentWindow
         Loop
 

@@ -219,7 +219,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             'Answer-Driven Assembly Filtering Engine Intelligence...
             '   Original Intelligence Label: [Match-Window-Condition-With-Value]
             '   MatchExpression.Value: [Product Type] NOT EQUALS [Rectangular]
-            If Not (.iShape = WindowTypes.Rectangular) Then
+            If Not (.iShape = WindowTypes.Rectangle) Then
                 ' This compares iShape, not the product type. Any shape other than Rectangular
                 ' drops the part.
                 ReturnCode = False

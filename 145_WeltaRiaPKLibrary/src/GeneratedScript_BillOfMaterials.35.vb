@@ -345,7 +345,7 @@ Partial Public Class GeneratedScript_BillOfMaterials
             End If
 
             ' Any shape other than rectangular removes the part, independent of the answers above.
-            If .iShape <> WindowTypes.Rectangular Then
+            If .iShape <> WindowTypes.Rectangle Then
                 PartIncluded = False
                 AddHistoryLogEntryFilterRule(55431, PartIncluded, AssemblyID, -1, -1, -1, BomHistoryActions.ExcludedFromAutoAdd, BomHistoryTargets.BomWindow)
             End If

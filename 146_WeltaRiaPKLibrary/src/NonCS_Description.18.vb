@@ -108,7 +108,7 @@ Partial Public Class NonCS_Description
 							'Verify that this component has a restricted unit as a parent
 							For Each aNewW As AWindow In DescriptionClass.RestrictedUnits
 								'restricted unit must be window, lite, or panel, and must have this grille as a child
-								If ((aNewW.SubUnitType <> SubUnitTypes.None) AndAlso (aNewW.glass.Count > 0) AndAlso aNewW.glass.Contains(Grille)) Then
+								If ((aNewW.SubUnitType <> SubUnitTypes.NotSpecified) AndAlso (aNewW.glass.Count > 0) AndAlso aNewW.glass.Contains(Grille)) Then
 									L_bComponentFound = True
 									Exit For
 								End If

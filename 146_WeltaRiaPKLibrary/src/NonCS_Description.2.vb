@@ -53,7 +53,7 @@ Partial Public Class NonCS_Description
     Public Sub UpdatePrevPrefixes_Push(ByVal SourceWindow As AWindow)
         ' A prefix is pushed only for a window with no sub-unit type, or for a sub-unit whose
         ' parent has more than one sub-unit.
-        If SourceWindow.SubUnitType = SubUnitTypes.None OrElse (SourceWindow.ParentWindow IsNot Nothing AndAlso SourceWindow.ParentWindow.SubUnits.Count > 1) Then
+        If SourceWindow.SubUnitType = SubUnitTypes.NotSpecified OrElse (SourceWindow.ParentWindow IsNot Nothing AndAlso SourceWindow.ParentWindow.SubUnits.Count > 1) Then
             If m_bUseVisualIndicatorForPrefix Then
                 m_oPrevPrefixes.Push(New KeyValuePair(Of AWindow, String)(SourceWindow, SourceWindow.VisualIndicator))
             Else

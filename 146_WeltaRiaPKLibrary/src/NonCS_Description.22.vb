@@ -143,7 +143,7 @@ Partial Public Class NonCS_Description
 
         ' Only top-level units report Series and Product. Sub-units add nothing here, although
         ' their property marker has already been added.
-        If Window.SubUnitType <> SubUnitTypes.None Then Exit Sub
+        If Window.SubUnitType <> SubUnitTypes.NotSpecified Then Exit Sub
 
         oDescriptionGroup.HeaderBackEndName = PRODUCT_SECTION_NAME
         oDescriptionGroup.RemoveDuplicates = False
@@ -206,7 +206,7 @@ Partial Public Class NonCS_Description
         ' Grille questions are gathered once per top-level unit, after all of its sub-units.
         ' Sub-units skip them and pass their SubUnitName as the prefix of their question items.
         Dim Grille As Boolean = True
-        If Window.SubUnitType <> SubUnitTypes.None Then
+        If Window.SubUnitType <> SubUnitTypes.NotSpecified Then
             oSubUnitName = Window.SubUnitName
             Grille = False
             EDIString_AddSubUnitBeginIdentifier(Window, QAValues)

@@ -542,7 +542,7 @@ Partial Public Class NonCS_Description
                         tmpUnit = TryCast(SegmentKey, AWindow)
                         ' A window dimension is hidden when the unit is a sub-unit, unless the
                         ' caller passed an explicit Visibility.
-                        If tmpUnit IsNot Nothing AndAlso tmpUnit.SubUnitType <> SubUnitTypes.None Then
+                        If tmpUnit IsNot Nothing AndAlso tmpUnit.SubUnitType <> SubUnitTypes.NotSpecified Then
                             ItVisible = False
                         End If
                     End If

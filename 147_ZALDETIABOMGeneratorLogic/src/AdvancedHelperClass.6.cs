@@ -44,7 +44,7 @@ namespace ZALDETIA.BOMGenerator.Logic
                     desc = desc + " " + temp.ToLower() + ", ";
                 }
 
-                if( ( (SimpleRule)Rule ).Shape != WindowTypes.AnyType )
+                if( ( (SimpleRule)Rule ).Shape != WindowTypes.NotSet )
                 {
                     temp = this.ExecuteSQLQuery( oSettings.ConnectionString, "SELECT DisplayName FROM Templates WHERE ID = " + Convert.ToInt32( ( (SimpleRule)Rule ).Shape ).ToString() + " AND Type = " + Convert.ToInt32( TemplateTypes.WindowType ).ToString() ).Tables[0].Rows[0]["DisplayName"].ToString();
 
@@ -63,7 +63,7 @@ namespace ZALDETIA.BOMGenerator.Logic
                     desc = desc + " with base product type of " + temp.ToLower();
                 }
 
-                if( ( (SimpleRule)Rule ).ProductConfiguration != ProductConfigurations.AnyType )
+                if( ( (SimpleRule)Rule ).ProductConfiguration != ProductConfigurations.NotSpecified )
                 {
                     if( ( (SimpleRule)Rule ).ProductConfiguration == ProductConfigurations.Standard )
                         desc += " in a standard configuration";
@@ -74,7 +74,7 @@ namespace ZALDETIA.BOMGenerator.Logic
                         desc = desc + " in a " + temp.ToLower() + " configuration";
                     }
                 }
-                if( ( (SimpleRule)Rule ).SubUnitType != SubUnitTypes.None )
+                if( ( (SimpleRule)Rule ).SubUnitType != SubUnitTypes.NotSpecified )
                 {
                     temp = this.ExecuteSQLQuery( oSettings.ConnectionString, "SELECT DisplayName FROM Templates WHERE ID = " + Convert.ToInt32( ( (SimpleRule)Rule ).SubUnitType ).ToString() + " AND Type = " + Convert.ToInt32( TemplateTypes.SubUnitType ).ToString() ).Tables[0].Rows[0]["DisplayName"].ToString();
 

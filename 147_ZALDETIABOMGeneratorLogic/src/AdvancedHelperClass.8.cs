@@ -169,7 +169,7 @@ namespace ZALDETIA.BOMGenerator.Logic
             {
                 baseProductTypeID = Convert.ToInt32(Rule.BaseProductType).ToString();
             }
-            if (Rule.ProductConfiguration != ProductConfigurations.NotApplicable)
+            if (Rule.ProductConfiguration != ProductConfigurations.NotSpecified)
             {
                 productConfigurationID = Convert.ToInt32(Rule.ProductConfiguration).ToString();
             }

@@ -264,7 +264,7 @@ namespace WeltaRia.UI
 			}
 
 			//tree
-			LoadWindowsets(-1,CustomLocation.All, false);
+			LoadWindowsets(-1,CustomLocation.Both, false);
 		}
 
 		/// <summary>
@@ -354,7 +354,7 @@ namespace WeltaRia.UI
 							// returns to the full view.
 							this.alWindowSets.Clear();
 							UnlockAllCells();
-							LoadWindowsets(0, CustomLocation.All, false);
+							LoadWindowsets(0, CustomLocation.Both, false);
 						}
 					}
 					catch{}
@@ -391,7 +391,7 @@ namespace WeltaRia.UI
 						{
 							this.alWindowSets.Clear();
 							UnlockAllCells();
-							LoadWindowsets(0, CustomLocation.All, false);
+							LoadWindowsets(0, CustomLocation.Both, false);
 						}
 					}
 					catch{}
@@ -456,7 +456,7 @@ namespace WeltaRia.UI
 					//can't have more than 1 windowset in the selection
 					if(UnitPresent(this.zaldetiaGrid1.SelectedCells))
 					{
-						LoadWindowsets(-1, CustomLocation.All, false);
+						LoadWindowsets(-1, CustomLocation.Both, false);
 						return;
 					}
 
@@ -534,7 +534,7 @@ namespace WeltaRia.UI
 				}
 				else
 				{
-					LoadWindowsets(-1, CustomLocation.All, false);
+					LoadWindowsets(-1, CustomLocation.Both, false);
 				}
 			}
 		}
@@ -601,7 +601,7 @@ namespace WeltaRia.UI
 			// can be chosen again by the next first unit.
 			if(this.alWindowSets.Count == 0)
 			{
-				LoadWindowsets(0, CustomLocation.All, false);
+				LoadWindowsets(0, CustomLocation.Both, false);
 			}
 		}
 
@@ -637,7 +637,7 @@ namespace WeltaRia.UI
 					this.m_iBrandID = BrandID;
 					this.m_iTokenID = ((IDataAccess)m_dctDataAccess.All[this.m_iBrandID]).GetTokenNodeID(this.m_sToken);
 				}
-				LoadWindowsets(-1, CustomLocation.All, false);
+				LoadWindowsets(-1, CustomLocation.Both, false);
 				bRetVal = true;
 			}
 			return bRetVal;
@@ -888,7 +888,7 @@ namespace WeltaRia.UI
 		private void FormSideBySideWindowSets_Load(object sender, System.EventArgs e)
 		{
 			//load windowsettree
-			LoadWindowsets(0,CustomLocation.All, false);
+			LoadWindowsets(0,CustomLocation.Both, false);
 		}
 
 		private void FormSideBySideWindowSets_Shown(object sender, EventArgs e)

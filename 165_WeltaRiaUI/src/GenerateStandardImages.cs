@@ -151,7 +151,7 @@ namespace WeltaRia.UI
 								aWndGroup.WindowSets.Add(aWndSet);
 								//apply a standard to the window set
 								if(new ApplyStandard().ApplyStandardToWindowSet(
-									aWndSet, oDA, oStandard, AnsweredBy.NotAnswered ))
+									aWndSet, oDA, oStandard, AnsweredBy.UnAnswered ))
 								{
 									//calc the window group
 									aWndGroup.CalcMullWindowGroups(false);
@@ -204,7 +204,7 @@ namespace WeltaRia.UI
 
 							//apply a standard to the window
 							new ApplyStandard().ApplyStandardToWindow(aWndSet, aWnd, strStdXML,
-								oDA, true, true, oStandard.GroupID, oStandard, AnsweredBy.NotAnswered);
+								oDA, true, true, oStandard.GroupID, oStandard, AnsweredBy.UnAnswered);
                         
 						}
 

@@ -299,7 +299,7 @@ namespace WeltaRia.UI
             // The first argument is true only while fewer than four failures in a row have been
             // counted. For example, counts 0 to 3 pass true, and the fifth failing display passes
             // false.
-            if (!BusinessLogicMulls.ValidateMulls( m_iDisplayFailCount < 4, m_oWG, m_oMullHelpers, AnsweredBy.Client )) // throws away selected texture answers, replaces moot mulls.
+            if (!BusinessLogicMulls.ValidateMulls( m_iDisplayFailCount < 4, m_oWG, m_oMullHelpers, AnsweredBy.Code )) // throws away selected texture answers, replaces moot mulls.
             {
                 m_iDisplayFailCount++;
                 // The host may redisplay this control from here. That nested display runs to the
@@ -822,7 +822,7 @@ namespace WeltaRia.UI
 			if(EA.ListAnswer != null)
 				AnswerID = EA.ListAnswer.IntID;
 
-			switch( BusinessLogicMulls.HandleQuestionChange(oTag.oQ, EA.StringAnswer, AnswerID, IgnoreStackingLock, true, m_oMullHelpers, m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, AnsweredBy.Operator) )
+			switch( BusinessLogicMulls.HandleQuestionChange(oTag.oQ, EA.StringAnswer, AnswerID, IgnoreStackingLock, true, m_oMullHelpers, m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, AnsweredBy.User) )
 			{
 				case HandleQuestionChangeResult.ValueChanged:
 					OnPropertyChanged();
@@ -842,7 +842,7 @@ namespace WeltaRia.UI
 			{
 				// The type change is sent and PropertyChanged is raised without checking any
 				// result.
-				BusinessLogicMulls.HandleTypeChange((MullTypes)EA.ListAnswer.IntID, this.NewlyStackedWS, IgnoreStackingLock, true, m_oMullHelpers, AnsweredBy.Operator);
+				BusinessLogicMulls.HandleTypeChange((MullTypes)EA.ListAnswer.IntID, this.NewlyStackedWS, IgnoreStackingLock, true, m_oMullHelpers, AnsweredBy.User);
 				OnPropertyChanged();
 			}
 		}
@@ -851,7 +851,7 @@ namespace WeltaRia.UI
 		{
 			if( EA.ListAnswer != null )
 			{
-				BusinessLogicMulls.HandleOptionChange(EA.ListAnswer.IntID, this.NewlyStackedWS, IgnoreStackingLock, true, m_oMullHelpers, AnsweredBy.Operator);
+				BusinessLogicMulls.HandleOptionChange(EA.ListAnswer.IntID, this.NewlyStackedWS, IgnoreStackingLock, true, m_oMullHelpers, AnsweredBy.User);
 				OnPropertyChanged();
 			}
 		}
@@ -879,7 +879,7 @@ namespace WeltaRia.UI
 
 			if( EA.ListAnswer != null)
 			{
-				switch( BusinessLogicMulls.HandleStandardValueChange( EA.ListAnswer.ID, EA.StringAnswer, this.NewlyStackedWS, IgnoreStackingLock, m_lMulls, true, m_oMullHelpers, m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, AnsweredBy.Operator) )
+				switch( BusinessLogicMulls.HandleStandardValueChange( EA.ListAnswer.ID, EA.StringAnswer, this.NewlyStackedWS, IgnoreStackingLock, m_lMulls, true, m_oMullHelpers, m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, AnsweredBy.User) )
 				{
 					case HandleQuestionChangeResult.ValueChanged:
 						OnPropertyChanged();
@@ -901,7 +901,7 @@ namespace WeltaRia.UI
 			// A null string is ignored and nothing is raised.
 			if( EA.StringAnswer != null)
 			{
-				switch( BusinessLogicMulls.HandleCustomValueChange( EA.StringAnswer, m_lMulls, this.NewlyStackedWS, IgnoreStackingLock, true, m_oMullHelpers, m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, AnsweredBy.Operator) )
+				switch( BusinessLogicMulls.HandleCustomValueChange( EA.StringAnswer, m_lMulls, this.NewlyStackedWS, IgnoreStackingLock, true, m_oMullHelpers, m_oNumericDisplayParameters.ConvertMeasurementValues, m_oNumericDisplayParameters.BackendMeasurementType, m_oNumericDisplayParameters.DisplayMeasurementType, AnsweredBy.User) )
 				{
 					case HandleQuestionChangeResult.ValueChanged:
 						OnPropertyChanged();
@@ -917,7 +917,7 @@ namespace WeltaRia.UI
 		{
 			if( EA.ListAnswer != null)
 			{
-				BusinessLogicMulls.HandleMirrorChange(EA.ListAnswer.IntID, this.NewlyStackedWS, IgnoreStackingLock, true, m_oMullHelpers, AnsweredBy.Operator);
+				BusinessLogicMulls.HandleMirrorChange(EA.ListAnswer.IntID, this.NewlyStackedWS, IgnoreStackingLock, true, m_oMullHelpers, AnsweredBy.User);
 				OnPropertyChanged();
 			}
 		}

@@ -379,11 +379,11 @@ namespace WeltaRia.UI
                     switch (oST)
                     {
                         case StackingTypes.RightToLeft:  // Mull to Right
-                        case StackingTypes.LeftToRight:  // Mull to Left
+                        case StackingTypes.OneWide:  // Mull to Left
                             // When mulling to the left the new unit attaches at position 1. When
                             // mulling to the right it attaches at the lower unit's NumberWide, its
                             // last position.
-                            m_oAddFormBusinessLogic.DoMullXWide(oWG, oLowerWS, oST == StackingTypes.LeftToRight ? 1 : oLowerWS.NumberWide, oWS, oMull, oBSRDP, false, AnsweredBy.System);
+                            m_oAddFormBusinessLogic.DoMullXWide(oWG, oLowerWS, oST == StackingTypes.OneWide ? 1 : oLowerWS.NumberWide, oWS, oMull, oBSRDP, false, AnsweredBy.System);
                             break;
                         case StackingTypes.Custom:
                             bStacked = DoCustom(oBSRDP);
@@ -521,13 +521,13 @@ namespace WeltaRia.UI
                     TreeNodeDataTypes type = TND.TreeNodeDataType;
                     var tn = new TreeNodeInTree();
                     tn.DisplayName = TVI.Header.ToString();
-                    tn.Type = ProductTreeImageType.ProductTreeNode;
+                    tn.Type = ProductTreeImageType.TreeNode;
                     tn.TreeNode = TVI;
                     // The brand ID is used as a lookup key into All. A node whose brand is missing
                     // there is not handled.
                     var dataAccess = DataAccessDictionary.All[TND.BrandID];
                     string relativeImageLocation = null;
-                    if (type == TreeNodeDataTypes.Folder)
+                    if (type == TreeNodeDataTypes.Brand)
                     { // Folders don't carry image information, so we need to look to the brand for the image.
                         relativeImageLocation = GetBrandProductTreeImageLocation(TND.BrandID, AppConfig);
                     }
@@ -578,7 +578,7 @@ namespace WeltaRia.UI
             {
                 m_oSelectedNode = oTreeNodeData;
                 m_iSelectedTreeID = m_oSelectedNode.ID;
-                if (oTreeNodeData.TreeNodeDataType != TreeNodeDataTypes.Folder)
+                if (oTreeNodeData.TreeNodeDataType != TreeNodeDataTypes.Brand)
                 {
                     #region Get Tree Node Pictures
                     oImages = m_oAddFormBusinessLogic.GetProductTreeImagesForTreeNode(oTreeNodeData, TreeInfo, GetQuickCodeItems());
@@ -620,7 +620,7 @@ namespace WeltaRia.UI
 					TreeID = m_iSelectedTreeID;
 					WSID = ((WindowSetImages)ChosenImage).WindowSetID;
 					break;
-				case ProductTreeImageType.ProductTreeNode:
+				case ProductTreeImageType.TreeNode:
 					TreeID = ((TreeNodeData)((TreeNodeInTree)ChosenImage).TreeNode.Tag).ID;
 					WSID = -1;
 					break;
@@ -653,8 +653,8 @@ namespace WeltaRia.UI
 					m_bNewWGCreated = true;
 					oWG = frmsbs.WindowGroup;
 				}
-				// Custom side-by-side groups always switch to database-driven manual mulling.
-				oWG.MullingWorkflow = MullingWorkflows.DatabaseDrivenManualMulling;  // Added 10/20
+				// Custom side-by-side groups always switch to the custom mulling grid.
+				oWG.MullingWorkflow = MullingWorkflows.CustomMullingGrid;  // Added 10/20
 				DialogResult = true;
 			}
 		}
@@ -1074,10 +1074,10 @@ namespace WeltaRia.UI
 						switch (oST)
 						{
 							case StackingTypes.RightToLeft:  // Mull to Right
-							case StackingTypes.LeftToRight:  // Mull to Left
+							case StackingTypes.OneWide:  // Mull to Left
 								// Same position rule as when adding: position 1 for left-to-right,
 								// the lower unit's NumberWide for right-to-left.
-								m_oAddFormBusinessLogic.DoMullXWide(oWG, oLowerWS, oST == StackingTypes.LeftToRight ? 1 : oLowerWS.NumberWide, oWS, oMull, oBSRDP, false, AnsweredBy.System);
+								m_oAddFormBusinessLogic.DoMullXWide(oWG, oLowerWS, oST == StackingTypes.OneWide ? 1 : oLowerWS.NumberWide, oWS, oMull, oBSRDP, false, AnsweredBy.System);
 								break;
 							case StackingTypes.Custom:
 								if (!DoCustom(oBSRDP))
@@ -1378,9 +1378,9 @@ namespace WeltaRia.UI
 
 			if (bFoundSet)
 			{
-				// Email mulling replaces the unit through the side-by-side form, using every site
+				// A side-by-side group replaces the unit through the side-by-side form, using every site
 				// mulled to it.
-				if (WindowGroup.MullingWorkflow == MullingWorkflows.EmailMulling)
+				if (WindowGroup.MullingWorkflow == MullingWorkflows.AddSideBySide)
 				{
 					GenerateMullingSitesParameters gp = new GenerateMullingSitesParameters(WindowGroup);
 					WindowGroup.LibraryObject.GetMullingSiteSettings(gp);

@@ -219,13 +219,13 @@ namespace WeltaRia.UI
                 oTreeNodeData.ID = oNormalTreeNodeLoop.ID;
                 oTreeNodeData.TreeNodeDataType = oNormalTreeNodeLoop.NodeType == TreeNodeType.Brand
                     ? TreeNodeDataTypes.Brand
-                    : TreeNodeDataTypes.Normal;
+                    : TreeNodeDataTypes.Tree;
                 oTreeNodeData.ImageRelativePath = oNormalTreeNodeLoop.ImageRelativePath;
                 oTreeNodeData.BrandID = oNormalTreeNodeLoop.BrandID;
                 oTreeNodeData.TreeIcon = oNormalTreeNodeLoop.TreeIcon;
-                // Siblings are stored as Normal type whatever the parent's type, which affects
+                // Siblings are stored as Tree type whatever the parent's type, which affects
                 // which types FindTreeNode can match through a sibling.
-                oTreeNodeData.AddSiblings(oNormalTreeNodeLoop.Siblings,TreeNodeDataTypes.Normal);
+                oTreeNodeData.AddSiblings(oNormalTreeNodeLoop.Siblings,TreeNodeDataTypes.Tree);
                 oTreeNode.Tag = oTreeNodeData;
                 this.BaseTreeViewControl.Items.Add(oTreeNode);
                 if (oNormalTreeNodeLoop.Children != null)
@@ -252,11 +252,11 @@ namespace WeltaRia.UI
                     oTreeNodeData.ID = oNormalTreeNode.ID;
                     oTreeNodeData.TreeNodeDataType = oNormalTreeNode.NodeType == TreeNodeType.Brand
                         ? TreeNodeDataTypes.Brand
-                        : TreeNodeDataTypes.Normal;
+                        : TreeNodeDataTypes.Tree;
                     oTreeNodeData.BrandID = oNormalTreeNode.BrandID;
                     oTreeNodeData.ImageRelativePath = oNormalTreeNode.ImageRelativePath;
                     oTreeNodeData.TreeIcon = oNormalTreeNode.TreeIcon;
-                    oTreeNodeData.AddSiblings(oNormalTreeNode.Siblings,TreeNodeDataTypes.Normal);
+                    oTreeNodeData.AddSiblings(oNormalTreeNode.Siblings,TreeNodeDataTypes.Tree);
                     oTreeNode.Tag = oTreeNodeData;
                     ParentNode.Items.Add(oTreeNode);
                     if (oNormalTreeNode.Children != null)
@@ -276,7 +276,7 @@ namespace WeltaRia.UI
                     oTreeNodeData.TreeNodeDataType = TreeNodeDataTypes.WindowSet;
                     oTreeNodeData.BrandID = oWindowSetTreeNode.BrandID;
                     oTreeNodeData.TreeIcon = oWindowSetTreeNode.TreeIcon;
-                    oTreeNodeData.AddSiblings(oWindowSetTreeNode.Siblings,TreeNodeDataTypes.Normal);
+                    oTreeNodeData.AddSiblings(oWindowSetTreeNode.Siblings,TreeNodeDataTypes.Tree);
                     oTreeNode.Tag = oTreeNodeData;
                     // Window sets marked Invisible still get a TreeViewItem built but are never
                     // added, so they cannot be found, selected or dragged from this tree.

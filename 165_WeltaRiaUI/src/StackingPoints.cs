@@ -143,11 +143,11 @@ namespace WeltaRia.UI
 
 			this.SelectablePoints = new List<PrimeContainer>();
 
-			// Only points with Normal status become selectable. The others are still drawn, but
+			// Only points with NotSelected status become selectable. The others are still drawn, but
 			// SelectedPoint returns null for them.
 			foreach (StackingPoint sp in allStackingPoints)
 			{
-				if (sp.Status == StackingPointStatus.Normal)
+				if (sp.Status == StackingPointStatus.NotSelected)
 				{
 					this.SelectablePoints.Add(sp.PC);
 				}

@@ -39,11 +39,11 @@ namespace WeltaRia.UI
 			// Preselects the windowset's current type if that option is enabled. Otherwise it
 			// picks the first enabled option in the order Match, One Wide, Custom. If none are
 			// enabled, nothing is checked.
-			if (oWS.StackingType == StackingTypes.Inline && optMatch.Enabled)
+			if (oWS.StackingType == StackingTypes.MatchLowerUnit && optMatch.Enabled)
 			{
 				optMatch.Checked = true;
 			}
-			else if (oWS.StackingType == StackingTypes.One_Wide && optOneWide.Enabled)
+			else if (oWS.StackingType == StackingTypes.OneWide && optOneWide.Enabled)
 			{
 				optOneWide.Checked = true;
 			}

@@ -132,14 +132,14 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Base Price", r_fBasePriceValue)
             ' The history entry uses the "=" operator and repeats the price as the new value. Each
             ' branch passes its own id, so keep each id paired with its price when editing.
-            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 64968, r_fBasePriceNew, False)
+            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 64968, r_fBasePriceNew, False)
         End If
         If winProps.QV39_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/4""" Then
             r_fBasePriceValue = 0F
             r_fBasePriceValue += 6441.0F
             r_fBasePriceNew = r_fBasePriceValue
             winPMC.SetPriceModValue("Base Price", r_fBasePriceValue)
-            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 64971, r_fBasePriceNew, False)
+            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 64971, r_fBasePriceNew, False)
         End If
     End Sub
 
@@ -156,14 +156,14 @@ Partial Public Class GeneratedScript_Pricing
             r_fBasePriceValue += 9477.0F
             r_fBasePriceNew = r_fBasePriceValue
             winPMC.SetPriceModValue("Base Price", r_fBasePriceValue)
-            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 74970, r_fBasePriceNew, False)
+            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 74970, r_fBasePriceNew, False)
         End If
         If winProps.QV39_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/4""" Then
             r_fBasePriceValue = 0F
             r_fBasePriceValue += 9611.0F
             r_fBasePriceNew = r_fBasePriceValue
             winPMC.SetPriceModValue("Base Price", r_fBasePriceValue)
-            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 74971, r_fBasePriceNew, False)
+            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 74971, r_fBasePriceNew, False)
         End If
     End Sub
 
@@ -228,14 +228,14 @@ Partial Public Class GeneratedScript_Pricing
             r_fBasePriceValue += 6777.0F
             r_fBasePriceNew = r_fBasePriceValue
             winPMC.SetPriceModValue("Base Price", r_fBasePriceValue)
-            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 64974, r_fBasePriceNew, False)
+            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 64974, r_fBasePriceNew, False)
         End If
         If winProps.QV39_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/4""" Then
             r_fBasePriceValue = 0F
             r_fBasePriceValue += 6924.0F
             r_fBasePriceNew = r_fBasePriceValue
             winPMC.SetPriceModValue("Base Price", r_fBasePriceValue)
-            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 64972, r_fBasePriceNew, False)
+            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 64972, r_fBasePriceNew, False)
         End If
     End Sub
 
@@ -251,14 +251,14 @@ Partial Public Class GeneratedScript_Pricing
             r_fBasePriceValue += 10599.0F
             r_fBasePriceNew = r_fBasePriceValue
             winPMC.SetPriceModValue("Base Price", r_fBasePriceValue)
-            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 74972, r_fBasePriceNew, False)
+            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 74972, r_fBasePriceNew, False)
         End If
         If winProps.QV39_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/4""" Then
             r_fBasePriceValue = 0F
             r_fBasePriceValue += 10746.0F
             r_fBasePriceNew = r_fBasePriceValue
             winPMC.SetPriceModValue("Base Price", r_fBasePriceValue)
-            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 74973, r_fBasePriceNew, False)
+            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 74973, r_fBasePriceNew, False)
         End If
     End Sub
 
@@ -323,14 +323,14 @@ Partial Public Class GeneratedScript_Pricing
             r_fBasePriceValue += 7835.0F
             r_fBasePriceNew = r_fBasePriceValue
             winPMC.SetPriceModValue("Base Price", r_fBasePriceValue)
-            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 64959, r_fBasePriceNew, False)
+            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 64959, r_fBasePriceNew, False)
         End If
         If winProps.QV39_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/4""" Then
             r_fBasePriceValue = 0F
             r_fBasePriceValue += 7982.0F
             r_fBasePriceNew = r_fBasePriceValue
             winPMC.SetPriceModValue("Base Price", r_fBasePriceValue)
-            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 64965, r_fBasePriceNew, False)
+            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 64965, r_fBasePriceNew, False)
         End If
     End Sub
 
@@ -346,14 +346,14 @@ Partial Public Class GeneratedScript_Pricing
             r_fBasePriceValue += 12255.0F
             r_fBasePriceNew = r_fBasePriceValue
             winPMC.SetPriceModValue("Base Price", r_fBasePriceValue)
-            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 74974, r_fBasePriceNew, False)
+            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 74974, r_fBasePriceNew, False)
         End If
         If winProps.QV39_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/4""" Then
             r_fBasePriceValue = 0F
             r_fBasePriceValue += 12402.0F
             r_fBasePriceNew = r_fBasePriceValue
             winPMC.SetPriceModValue("Base Price", r_fBasePriceValue)
-            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 74975, r_fBasePriceNew, False)
+            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 74975, r_fBasePriceNew, False)
         End If
     End Sub
 
@@ -418,14 +418,14 @@ Partial Public Class GeneratedScript_Pricing
             r_fBasePriceValue += 8688.0F
             r_fBasePriceNew = r_fBasePriceValue
             winPMC.SetPriceModValue("Base Price", r_fBasePriceValue)
-            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 64960, r_fBasePriceNew, False)
+            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 64960, r_fBasePriceNew, False)
         End If
         If winProps.QV39_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/4""" Then
             r_fBasePriceValue = 0F
             r_fBasePriceValue += 8862.0F
             r_fBasePriceNew = r_fBasePriceValue
             winPMC.SetPriceModValue("Base Price", r_fBasePriceValue)
-            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 64966, r_fBasePriceNew, False)
+            AddPricingHistory("Base Price", r_fBasePriceValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 64966, r_fBasePriceNew, False)
         End If
     End Sub
 

@@ -20,7 +20,7 @@ Partial Public Class GeneratedScript_Pricing
             dBasePrice = winPMC.ContainingUnit.Width
             ' The table name fixes brand, door type and height band, so each branch must name the
             ' table that matches its own test.
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVENUA Quad Door Base Price 7 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVENUA Quad Door Base Price 7 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             ' Old and new values are the same number here, and the step is logged with the "="
@@ -34,7 +34,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVENUA Quad Door Base Price 7 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVENUA Quad Door Base Price 7 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 88978, dNewBasePrice, False)
@@ -104,7 +104,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Double Doors Base Price 5 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Double Doors Base Price 5 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 88647, dNewBasePrice, False)
@@ -114,7 +114,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Double Doors Base Price 5 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Double Doors Base Price 5 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 88648, dNewBasePrice, False)
@@ -139,7 +139,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVPNUA Double Doors Base Price 5 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVPNUA Double Doors Base Price 5 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 88838, dNewBasePrice, False)
@@ -149,7 +149,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVPNUA Double Doors Base Price 5 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVPNUA Double Doors Base Price 5 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 88837, dNewBasePrice, False)
@@ -168,7 +168,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Double Doors Base Price 7 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Double Doors Base Price 7 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 88650, dNewBasePrice, False)
@@ -178,7 +178,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Double Doors Base Price 7 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Double Doors Base Price 7 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 88651, dNewBasePrice, False)
@@ -202,7 +202,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVPNUA Double Doors Base Price 7 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVPNUA Double Doors Base Price 7 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 88842, dNewBasePrice, False)
@@ -212,7 +212,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVPNUA Double Doors Base Price 7 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVPNUA Double Doors Base Price 7 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 88841, dNewBasePrice, False)
@@ -271,7 +271,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Triple Door Base Price XOX 5 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Triple Door Base Price XOX 5 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 88662, dNewBasePrice, False)
@@ -281,7 +281,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Triple Door Base Price XOX 5 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Triple Door Base Price XOX 5 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 88663, dNewBasePrice, False)
@@ -305,7 +305,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVPNUA Triple Door Base Price XOX 5 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVPNUA Triple Door Base Price XOX 5 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 89669, dNewBasePrice, False)
@@ -315,7 +315,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVPNUA Triple Door Base Price XOX 5 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVPNUA Triple Door Base Price XOX 5 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 89670, dNewBasePrice, False)
@@ -333,7 +333,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Triple Door Base Price XOX 7 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Triple Door Base Price XOX 7 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 88665, dNewBasePrice, False)
@@ -343,7 +343,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Triple Door Base Price XOX 7 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Triple Door Base Price XOX 7 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 88666, dNewBasePrice, False)
@@ -367,7 +367,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVPNUA Triple Door Base Price XOX 7 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVPNUA Triple Door Base Price XOX 7 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 89672, dNewBasePrice, False)
@@ -377,7 +377,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVPNUA Triple Door Base Price XOX 7 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVPNUA Triple Door Base Price XOX 7 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 89673, dNewBasePrice, False)
@@ -413,7 +413,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Triple Door Base Price OXO 5 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Triple Door Base Price OXO 5 610", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 88669, dNewBasePrice, False)
@@ -423,7 +423,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim dBasePrice As Single
             Dim dNewBasePrice As Single
             dBasePrice = winPMC.ContainingUnit.Width
-            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Triple Door Base Price OXO 5 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.ERR_PK_SUCCESS, Me.m_iPriceBookID)
+            dBasePrice = DirectCast(Me, WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("2023 BVP Triple Door Base Price OXO 5 80", "0", dBasePrice, 0, WeltaRia.Data.PricingReturnCodes.NoRound, Me.m_iPriceBookID)
             dNewBasePrice = dBasePrice
             winPMC.SetPriceModValue("Base Price", dBasePrice)
             AddPricingHistory("Base Price", dBasePrice, iUnit, -1, -1, -1, "=", 88670, dNewBasePrice, False)

@@ -68,7 +68,7 @@ Partial Public Class GeneratedScript_Pricing
 			fPercentOff = fNewPriceModValue
 			winPMC.SetPriceModValue("Staining - Slab", fNewPriceModValue)
 			'Customer Code Description: Base Price
-			AddPricingHistory("Staining - Slab", fNewPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 77002, fPercentOff, False)
+			AddPricingHistory("Staining - Slab", fNewPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 77002, fPercentOff, False)
 
 		End If
 
@@ -125,7 +125,7 @@ Partial Public Class GeneratedScript_Pricing
 			fNewPriceModValue = winPMC.GetPriceModValue("Staining - Slab") - fNewPriceModValue
 			winPMC.SetPriceModValue("Staining - Slab", fNewPriceModValue)
 			'Customer Code Description: No Stain Credit
-			AddPricingHistory("Staining - Slab", fNewPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "-", 79752, fPercentOff, False)
+			AddPricingHistory("Staining - Slab", fNewPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "-", 79752, fPercentOff, False)
 
 		End If
 
@@ -161,7 +161,7 @@ Partial Public Class GeneratedScript_Pricing
 			fPercentOff = fNewPriceModValue
 			winPMC.SetPriceModValue("Staining - Slab", fNewPriceModValue)
 			'Customer Code Description: Base Price
-			AddPricingHistory("Staining - Slab", fNewPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 77003, fPercentOff, False)
+			AddPricingHistory("Staining - Slab", fNewPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 77003, fPercentOff, False)
 
 		End If
 
@@ -197,7 +197,7 @@ Partial Public Class GeneratedScript_Pricing
 			fNewPriceModValue = winPMC.GetPriceModValue("Staining - Slab") - fNewPriceModValue
 			winPMC.SetPriceModValue("Staining - Slab", fNewPriceModValue)
 			'Customer Code Description: No Stain Credit
-			AddPricingHistory("Staining - Slab", fNewPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "-", 79750, fPercentOff, False)
+			AddPricingHistory("Staining - Slab", fNewPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "-", 79750, fPercentOff, False)
 
 		End If
 
@@ -217,7 +217,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPriceModValue = fNewPriceModValue * winPMC.GetPriceModValue("Staining - Slab")
             winPMC.SetPriceModValue("Staining - Slab", fNewPriceModValue)
             'Customer Code Description: Slab Price
-            AddPricingHistory("Staining - Slab", fNewPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "x", 79751, fPercentOff, False)
+            AddPricingHistory("Staining - Slab", fNewPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 79751, fPercentOff, False)
         End If
 
         ' The same rule applies with a factor of 3: 445 x 3 = 1335 when there is no stain credit.
@@ -233,7 +233,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPriceModValue = fNewPriceModValue * winPMC.GetPriceModValue("Staining - Slab")
             winPMC.SetPriceModValue("Staining - Slab", fNewPriceModValue)
             'Customer Code Description: Slab Price
-            AddPricingHistory("Staining - Slab", fNewPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "x", 79753, fPercentOff, False)
+            AddPricingHistory("Staining - Slab", fNewPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 79753, fPercentOff, False)
         End If
 
         ' The same rule applies with a factor of 4: 445 x 4 = 1780, or 399 x 4 = 1596 with the
@@ -250,7 +250,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPriceModValue = fNewPriceModValue * winPMC.GetPriceModValue("Staining - Slab")
             winPMC.SetPriceModValue("Staining - Slab", fNewPriceModValue)
             'Customer Code Description: Slab Price
-            AddPricingHistory("Staining - Slab", fNewPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "x", 79754, fPercentOff, False)
+            AddPricingHistory("Staining - Slab", fNewPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 79754, fPercentOff, False)
         End If
 
 		' VB binds AndAlso tighter than OrElse, so this is eight separate alternatives. The casing
@@ -268,7 +268,7 @@ Partial Public Class GeneratedScript_Pricing
 			fPercentOff = fNewPriceModValue
 			winPMC.SetPriceModValue("Staining - Glass Moulding", fNewPriceModValue)
 			'Customer Code Description: Base Price
-			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 77004, fPercentOff, False)
+			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 77004, fPercentOff, False)
 
 		End If
 
@@ -288,7 +288,7 @@ Partial Public Class GeneratedScript_Pricing
 			fNewPriceModValue = fNewPriceModValue + winPMC.GetPriceModValue("Staining - Glass Moulding")
 			winPMC.SetPriceModValue("Staining - Glass Moulding", fNewPriceModValue)
 			'Customer Code Description: Exterior Shelf
-			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "+", 79757, fPercentOff, False)
+			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "+", 79757, fPercentOff, False)
 
 		End If
 
@@ -309,7 +309,7 @@ Partial Public Class GeneratedScript_Pricing
 			fNewPriceModValue = fNewPriceModValue * winPMC.GetPriceModValue("Staining - Glass Moulding")
 			winPMC.SetPriceModValue("Staining - Glass Moulding", fNewPriceModValue)
 			'Customer Code Description: Accessory Price
-			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "x", 77005, fPercentOff, False)
+			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 77005, fPercentOff, False)
 
 		End If
 
@@ -326,7 +326,7 @@ Partial Public Class GeneratedScript_Pricing
 			fNewPriceModValue = fNewPriceModValue * winPMC.GetPriceModValue("Staining - Glass Moulding")
 			winPMC.SetPriceModValue("Staining - Glass Moulding", fNewPriceModValue)
 			'Customer Code Description: Accessory Price
-			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "x", 77006, fPercentOff, False)
+			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 77006, fPercentOff, False)
 
 		End If
 
@@ -343,7 +343,7 @@ Partial Public Class GeneratedScript_Pricing
 			fNewPriceModValue = fNewPriceModValue * winPMC.GetPriceModValue("Staining - Glass Moulding")
 			winPMC.SetPriceModValue("Staining - Glass Moulding", fNewPriceModValue)
 			'Customer Code Description: Accessory Price
-			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "x", 77007, fPercentOff, False)
+			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 77007, fPercentOff, False)
 
 		End If
 
@@ -362,7 +362,7 @@ Partial Public Class GeneratedScript_Pricing
 			fNewPriceModValue = fNewPriceModValue * winPMC.GetPriceModValue("Staining - Glass Moulding")
 			winPMC.SetPriceModValue("Staining - Glass Moulding", fNewPriceModValue)
 			'Customer Code Description: Accessory Price
-			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "x", 77008, fPercentOff, False)
+			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 77008, fPercentOff, False)
 
 		End If
 
@@ -381,7 +381,7 @@ Partial Public Class GeneratedScript_Pricing
 			fNewPriceModValue = fNewPriceModValue * winPMC.GetPriceModValue("Staining - Glass Moulding")
 			winPMC.SetPriceModValue("Staining - Glass Moulding", fNewPriceModValue)
 			'Customer Code Description: Slab Price
-			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "x", 77009, fPercentOff, False)
+			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 77009, fPercentOff, False)
 
 		End If
 
@@ -397,7 +397,7 @@ Partial Public Class GeneratedScript_Pricing
 			fNewPriceModValue = fNewPriceModValue * winPMC.GetPriceModValue("Staining - Glass Moulding")
 			winPMC.SetPriceModValue("Staining - Glass Moulding", fNewPriceModValue)
 			'Customer Code Description: Slab Price
-			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "x", 77010, fPercentOff, False)
+			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 77010, fPercentOff, False)
 
 		End If
 
@@ -413,7 +413,7 @@ Partial Public Class GeneratedScript_Pricing
 			fNewPriceModValue = fNewPriceModValue * winPMC.GetPriceModValue("Staining - Glass Moulding")
 			winPMC.SetPriceModValue("Staining - Glass Moulding", fNewPriceModValue)
 			'Customer Code Description: Slab Price
-			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "x", 77011, fPercentOff, False)
+			AddPricingHistory("Staining - Glass Moulding", fNewPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 77011, fPercentOff, False)
 
 		End If
 

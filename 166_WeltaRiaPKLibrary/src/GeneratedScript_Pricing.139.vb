@@ -42,7 +42,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90676 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Georg1in Border", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90676 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Georg1in Border", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90676)
             AddPricingHistory("Grille Price", Result_90676, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90676, Result_90676, False)
         End If
@@ -57,7 +57,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90677 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Georg1in STD", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90677 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Georg1in STD", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90677)
             AddPricingHistory("Grille Price", Result_90677, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90677, Result_90677, False)
         End If
@@ -72,7 +72,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90678 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Georg1in Valencia", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90678 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Georg1in Valencia", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90678)
             AddPricingHistory("Grille Price", Result_90678, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90678, Result_90678, False)
         End If
@@ -117,7 +117,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90649 As Single = DataAccess.LookupPricingDim("2023 PVC Grille Option Rect Border", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90649 As Single = DataAccess.LookupPricingDim("2023 PVC Grille Option Rect Border", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90649)
             AddPricingHistory("Grille Price", Result_90649, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90649, Result_90649, False)
         End If
@@ -132,7 +132,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90651 As Single = DataAccess.LookupPricingDim("2023 PVC Grille Option Rect STD", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90651 As Single = DataAccess.LookupPricingDim("2023 PVC Grille Option Rect STD", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90651)
             AddPricingHistory("Grille Price", Result_90651, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90651, Result_90651, False)
         End If
@@ -147,7 +147,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90652 As Single = DataAccess.LookupPricingDim("2023 PVC Grille Option Rect Valencia", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90652 As Single = DataAccess.LookupPricingDim("2023 PVC Grille Option Rect Valencia", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90652)
             AddPricingHistory("Grille Price", Result_90652, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90652, Result_90652, False)
         End If
@@ -168,7 +168,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90680 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Rect Border", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90680 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Rect Border", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90680)
             AddPricingHistory("Grille Price", Result_90680, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90680, Result_90680, False)
         End If
@@ -183,7 +183,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90681 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Rect STD", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90681 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Rect STD", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90681)
             AddPricingHistory("Grille Price", Result_90681, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90681, Result_90681, False)
         End If
@@ -198,7 +198,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90682 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Rect Valencia", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90682 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Rect Valencia", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90682)
             AddPricingHistory("Grille Price", Result_90682, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90682, Result_90682, False)
         End If
@@ -219,7 +219,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90664 As Single = DataAccess.LookupPricingDim("2023 PVC WS Grille Option Rect Border", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90664 As Single = DataAccess.LookupPricingDim("2023 PVC WS Grille Option Rect Border", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90664)
             AddPricingHistory("Grille Price", Result_90664, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90664, Result_90664, False)
         End If
@@ -234,7 +234,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90665 As Single = DataAccess.LookupPricingDim("2023 PVC WS Grille Option Rect STD", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90665 As Single = DataAccess.LookupPricingDim("2023 PVC WS Grille Option Rect STD", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90665)
             AddPricingHistory("Grille Price", Result_90665, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90665, Result_90665, False)
         End If
@@ -249,7 +249,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90666 As Single = DataAccess.LookupPricingDim("2023 PVC WS Grille Option Rect Valencia", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90666 As Single = DataAccess.LookupPricingDim("2023 PVC WS Grille Option Rect Valencia", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90666)
             AddPricingHistory("Grille Price", Result_90666, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90666, Result_90666, False)
         End If
@@ -294,7 +294,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90653 As Single = DataAccess.LookupPricingDim("2023 PVC Grille Option Slimline STD", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90653 As Single = DataAccess.LookupPricingDim("2023 PVC Grille Option Slimline STD", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90653)
             AddPricingHistory("Grille Price", Result_90653, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90653, Result_90653, False)
         End If
@@ -309,7 +309,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90655 As Single = DataAccess.LookupPricingDim("2023 PVC Grille Option Slimline Valencia", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90655 As Single = DataAccess.LookupPricingDim("2023 PVC Grille Option Slimline Valencia", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90655)
             AddPricingHistory("Grille Price", Result_90655, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90655, Result_90655, False)
         End If
@@ -324,7 +324,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90656 As Single = DataAccess.LookupPricingDim("2023 PVC Grille Option Slimline Border", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90656 As Single = DataAccess.LookupPricingDim("2023 PVC Grille Option Slimline Border", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90656)
             AddPricingHistory("Grille Price", Result_90656, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90656, Result_90656, False)
         End If
@@ -345,7 +345,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90684 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Slimline Border", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90684 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Slimline Border", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90684)
             AddPricingHistory("Grille Price", Result_90684, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90684, Result_90684, False)
         End If
@@ -360,7 +360,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90685 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Slimline STD", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90685 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Slimline STD", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90685)
             AddPricingHistory("Grille Price", Result_90685, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90685, Result_90685, False)
         End If
@@ -375,7 +375,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90686 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Slimline Valencia", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90686 As Single = DataAccess.LookupPricingDim("2023 2P2 Grill Option Slimline Valencia", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90686)
             AddPricingHistory("Grille Price", Result_90686, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90686, Result_90686, False)
         End If
@@ -396,7 +396,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90669 As Single = DataAccess.LookupPricingDim("2023 PVC WS Grille Option Slimline STD", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90669 As Single = DataAccess.LookupPricingDim("2023 PVC WS Grille Option Slimline STD", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90669)
             AddPricingHistory("Grille Price", Result_90669, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90669, Result_90669, False)
         End If
@@ -411,7 +411,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90668 As Single = DataAccess.LookupPricingDim("2023 PVC WS Grille Option Slimline Valencia", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90668 As Single = DataAccess.LookupPricingDim("2023 PVC WS Grille Option Slimline Valencia", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90668)
             AddPricingHistory("Grille Price", Result_90668, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90668, Result_90668, False)
         End If
@@ -426,7 +426,7 @@ Partial Public Class GeneratedScript_Pricing
             '  Y Axis:
             '  Modelling Type: LEAVE THIS OUT FOR NOW
             '  Set Price Mod Name to the result, named: Grille Price
-            Dim Result_90667 As Single = DataAccess.LookupPricingDim("2023 PVC WS Grille Option Slimline STD", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.Success, m_iPriceBookID)
+            Dim Result_90667 As Single = DataAccess.LookupPricingDim("2023 PVC WS Grille Option Slimline STD", "0", CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.InchesHighPrecision, RoundingDirections.Up, 0.01F, RoundingDirections.Up, 0.01F, "GlassWidthCalculated"), 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Grille Price", Result_90667)
             AddPricingHistory("Grille Price", Result_90667, iUnit, -1, SubUnitTypes.NotApplicable, -1, "=", 90667, Result_90667, False)
         End If

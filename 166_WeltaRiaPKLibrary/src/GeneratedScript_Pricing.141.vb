@@ -102,7 +102,7 @@ ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUn
             fNewValue = 0
             fOldValue = fNewValue
             winPMC.SetPriceModValue("Security Bar", fNewValue)
-            AddPricingHistory("Security Bar", fNewValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64099, fOldValue, False)
+            AddPricingHistory("Security Bar", fNewValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64099, fOldValue, False)
         End If
         ' These two-tone lock colours are matched without a visibility test. The metal finishes
         ' below also require the lock-colour question to be visible.
@@ -130,7 +130,7 @@ ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUn
             fNewValue = 0
             fOldValue = fNewValue
             winPMC.SetPriceModValue("Low E Argon Glass", fNewValue)
-            AddPricingHistory("Low E Argon Glass", fNewValue, iUnit, -1, SubUnitTypes.None, -1, "=", 79733, fOldValue, False)
+            AddPricingHistory("Low E Argon Glass", fNewValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79733, fOldValue, False)
         End If
         If ((winProps.QV36_Glass_GlassTypeAnswer = "Low-E/Argon") AndAlso IsVisible(winProps.Q36_Glass_GlassType)) Then
 
@@ -144,7 +144,7 @@ ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUn
 
             fNewValue = (fNewValue - fOldValue)
             winPMC.SetPriceModValue("Base Price", fNewValue)
-            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.None, -1, "-", 79470, fOldValue, False)
+            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "-", 79470, fOldValue, False)
         End If
         ' When this method is reached from R62919, the series is 5 or 21, so this test passes
         ' there.
@@ -267,7 +267,7 @@ ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUn
             ' For "=" rows, the history records the same value as both old and new.
             fOldValue = fNewValue
             winPMC.SetPriceModValue("Base Price", fNewValue)
-            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64268, fOldValue, False)
+            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64268, fOldValue, False)
         End If
         If (winProps.QV39_Frame_BaseJambDepthAnswer = "6 5/8""") OrElse _
 (winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/4""") Then
@@ -279,7 +279,7 @@ ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUn
             fNewValue = (fNewValue + 3050)
             fOldValue = fNewValue
             winPMC.SetPriceModValue("Base Price", fNewValue)
-            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.None, -1, "=", 65468, fOldValue, False)
+            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 65468, fOldValue, False)
         End If
     End Sub
 
@@ -301,7 +301,7 @@ ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUn
             fNewValue = (fNewValue + 3658)
             fOldValue = fNewValue
             winPMC.SetPriceModValue("Base Price", fNewValue)
-            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.None, -1, "=", 65476, fOldValue, False)
+            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 65476, fOldValue, False)
         End If
         If (winProps.QV39_Frame_BaseJambDepthAnswer = "6 5/8""") OrElse _
 (winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/4""") Then
@@ -313,7 +313,7 @@ ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUn
             fNewValue = (fNewValue + 3793)
             fOldValue = fNewValue
             winPMC.SetPriceModValue("Base Price", fNewValue)
-            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.None, -1, "=", 65475, fOldValue, False)
+            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 65475, fOldValue, False)
         End If
     End Sub
 
@@ -392,7 +392,7 @@ ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUn
             fNewValue = (fNewValue + 3219)
             fOldValue = fNewValue
             winPMC.SetPriceModValue("Base Price", fNewValue)
-            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.None, -1, "=", 65480, fOldValue, False)
+            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 65480, fOldValue, False)
         End If
         If (winProps.QV39_Frame_BaseJambDepthAnswer = "6 5/8""") OrElse _
 (winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/4""") Then
@@ -404,7 +404,7 @@ ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUn
             fNewValue = (fNewValue + 3219)
             fOldValue = fNewValue
             winPMC.SetPriceModValue("Base Price", fNewValue)
-            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.None, -1, "=", 65479, fOldValue, False)
+            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 65479, fOldValue, False)
         End If
     End Sub
 
@@ -426,7 +426,7 @@ ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUn
             fNewValue = (fNewValue + 3888)
             fOldValue = fNewValue
             winPMC.SetPriceModValue("Base Price", fNewValue)
-            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.None, -1, "=", 65470, fOldValue, False)
+            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 65470, fOldValue, False)
         End If
         If (winProps.QV39_Frame_BaseJambDepthAnswer = "6 5/8""") OrElse _
 (winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/4""") Then
@@ -438,7 +438,7 @@ ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUn
             fNewValue = (fNewValue + 4023)
             fOldValue = fNewValue
             winPMC.SetPriceModValue("Base Price", fNewValue)
-            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.None, -1, "=", 65469, fOldValue, False)
+            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 65469, fOldValue, False)
         End If
     End Sub
 
@@ -516,7 +516,7 @@ ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUn
             fNewValue = (fNewValue + 3521)
             fOldValue = fNewValue
             winPMC.SetPriceModValue("Base Price", fNewValue)
-            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.None, -1, "=", 65472, fOldValue, False)
+            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 65472, fOldValue, False)
         End If
         If (winProps.QV39_Frame_BaseJambDepthAnswer = "6 5/8""") OrElse _
 (winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/4""") Then
@@ -528,7 +528,7 @@ ByVal gaProps As GrilleAppInfo_PB7, ByVal winPMC As PriceModContainer, ByVal iUn
             fNewValue = (fNewValue + 3655)
             fOldValue = fNewValue
             winPMC.SetPriceModValue("Base Price", fNewValue)
-            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.None, -1, "=", 79426, fOldValue, False)
+            AddPricingHistory("Base Price", fNewValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79426, fOldValue, False)
         End If
     End Sub
 

@@ -35,7 +35,7 @@ ByVal iUnit As Integer)
             ' The container is set first and the history entry is added with the same value,
             ' so the log always matches what the container holds after this branch.
             winPMC.SetPriceModValue("Base Price", fRuleBasePrice)
-            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSet, -1.0!, "=", 82594, fOrigPriceModValue, False)
+            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 82594, fOrigPriceModValue, False)
         End If
 
         '------
@@ -47,7 +47,7 @@ ByVal iUnit As Integer)
             fRuleBasePrice += 14426.0!
             fOrigPriceModValue = fRuleBasePrice
             winPMC.SetPriceModValue("Base Price", fRuleBasePrice)
-            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSet, -1.0!, "=", 82593, fOrigPriceModValue, False)
+            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 82593, fOrigPriceModValue, False)
         End If
 
         '------
@@ -80,7 +80,7 @@ ByVal iUnit As Integer)
             fRuleBasePrice += 16224.0!
             fOrigPriceModValue = fRuleBasePrice
             winPMC.SetPriceModValue("Base Price", fRuleBasePrice)
-            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSet, -1.0!, "=", 82589, fOrigPriceModValue, False)
+            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 82589, fOrigPriceModValue, False)
         End If
 
         '------
@@ -92,7 +92,7 @@ ByVal iUnit As Integer)
             fRuleBasePrice += 16371.0!
             fOrigPriceModValue = fRuleBasePrice
             winPMC.SetPriceModValue("Base Price", fRuleBasePrice)
-            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSet, -1.0!, "=", 82588, fOrigPriceModValue, False)
+            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 82588, fOrigPriceModValue, False)
         End If
 
         '------
@@ -300,7 +300,7 @@ ByVal iUnit As Integer)
             fRuleBasePrice += 9139.0!
             fOrigPriceModValue = fRuleBasePrice
             winPMC.SetPriceModValue("Base Price", fRuleBasePrice)
-            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSet, -1.0!, "=", 81946, fOrigPriceModValue, False)
+            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 81946, fOrigPriceModValue, False)
         End If
 
         '------
@@ -312,7 +312,7 @@ ByVal iUnit As Integer)
             fRuleBasePrice += 9273.0!
             fOrigPriceModValue = fRuleBasePrice
             winPMC.SetPriceModValue("Base Price", fRuleBasePrice)
-            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSet, -1.0!, "=", 82322, fOrigPriceModValue, False)
+            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 82322, fOrigPriceModValue, False)
         End If
 
         '------
@@ -345,7 +345,7 @@ ByVal iUnit As Integer)
             fRuleBasePrice += 13598.0!
             fOrigPriceModValue = fRuleBasePrice
             winPMC.SetPriceModValue("Base Price", fRuleBasePrice)
-            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSet, -1.0!, "=", 82280, fOrigPriceModValue, False)
+            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 82280, fOrigPriceModValue, False)
         End If
 
         '------
@@ -357,7 +357,7 @@ ByVal iUnit As Integer)
             fRuleBasePrice += 13745.0!
             fOrigPriceModValue = fRuleBasePrice
             winPMC.SetPriceModValue("Base Price", fRuleBasePrice)
-            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSet, -1.0!, "=", 82323, fOrigPriceModValue, False)
+            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 82323, fOrigPriceModValue, False)
         End If
 
         '------
@@ -453,7 +453,7 @@ ByVal iUnit As Integer)
             fRuleBasePrice += 9788.0!
             fOrigPriceModValue = fRuleBasePrice
             winPMC.SetPriceModValue("Base Price", fRuleBasePrice)
-            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSet, -1.0!, "=", 81964, fOrigPriceModValue, False)
+            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 81964, fOrigPriceModValue, False)
         End If
 
         '------
@@ -465,7 +465,7 @@ ByVal iUnit As Integer)
             fRuleBasePrice += 9935.0!
             fOrigPriceModValue = fRuleBasePrice
             winPMC.SetPriceModValue("Base Price", fRuleBasePrice)
-            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSet, -1.0!, "=", 82324, fOrigPriceModValue, False)
+            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 82324, fOrigPriceModValue, False)
         End If
 
         '------
@@ -498,7 +498,7 @@ ByVal iUnit As Integer)
             fRuleBasePrice += 11356.0!
             fOrigPriceModValue = fRuleBasePrice
             winPMC.SetPriceModValue("Base Price", fRuleBasePrice)
-            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSet, -1.0!, "=", 82281, fOrigPriceModValue, False)
+            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 82281, fOrigPriceModValue, False)
         End If
 
         '------
@@ -510,7 +510,7 @@ ByVal iUnit As Integer)
             fRuleBasePrice += 11503.0!
             fOrigPriceModValue = fRuleBasePrice
             winPMC.SetPriceModValue("Base Price", fRuleBasePrice)
-            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSet, -1.0!, "=", 82325, fOrigPriceModValue, False)
+            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 82325, fOrigPriceModValue, False)
         End If
 
         '------
@@ -605,7 +605,7 @@ ByVal iUnit As Integer)
             fRuleBasePrice += 10898.0!
             fOrigPriceModValue = fRuleBasePrice
             winPMC.SetPriceModValue("Base Price", fRuleBasePrice)
-            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSet, -1.0!, "=", 81965, fOrigPriceModValue, False)
+            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 81965, fOrigPriceModValue, False)
         End If
 
         '------
@@ -617,7 +617,7 @@ ByVal iUnit As Integer)
             fRuleBasePrice += 11045.0!
             fOrigPriceModValue = fRuleBasePrice
             winPMC.SetPriceModValue("Base Price", fRuleBasePrice)
-            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSet, -1.0!, "=", 82326, fOrigPriceModValue, False)
+            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 82326, fOrigPriceModValue, False)
         End If
 
         '------
@@ -650,7 +650,7 @@ ByVal iUnit As Integer)
             fRuleBasePrice += 16878.0!
             fOrigPriceModValue = fRuleBasePrice
             winPMC.SetPriceModValue("Base Price", fRuleBasePrice)
-            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSet, -1.0!, "=", 82289, fOrigPriceModValue, False)
+            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 82289, fOrigPriceModValue, False)
         End If
 
         '------
@@ -662,7 +662,7 @@ ByVal iUnit As Integer)
             fRuleBasePrice += 17052.0!
             fOrigPriceModValue = fRuleBasePrice
             winPMC.SetPriceModValue("Base Price", fRuleBasePrice)
-            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSet, -1.0!, "=", 82327, fOrigPriceModValue, False)
+            AddPricingHistory("Base Price", fRuleBasePrice, iUnit, -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 82327, fOrigPriceModValue, False)
         End If
 
         '------

@@ -200,7 +200,7 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Base Price", dTotalAdditions)
             ' dTotal was just copied from dTotalAdditions, so the history entry records the same
             ' figure that was stored as the base price.
-            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSet, -1, _
+            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSpecified, -1, _
                             "=", 82053, dTotal, False)
 
         End If
@@ -216,7 +216,7 @@ Partial Public Class GeneratedScript_Pricing
             dTotal = dTotalAdditions
 
             winPMC.SetPriceModValue("Base Price", dTotalAdditions)
-            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSet, -1, _
+            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSpecified, -1, _
                             "=", 82112, dTotal, False)
 
         End If
@@ -242,7 +242,7 @@ Partial Public Class GeneratedScript_Pricing
             dTotal = dTotalAdditions
 
             winPMC.SetPriceModValue("Base Price", dTotalAdditions)
-            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSet, -1, _
+            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSpecified, -1, _
                             "=", 82121, dTotal, False)
 
         End If
@@ -256,7 +256,7 @@ Partial Public Class GeneratedScript_Pricing
             dTotal = dTotalAdditions
 
             winPMC.SetPriceModValue("Base Price", dTotalAdditions)
-            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSet, -1, _
+            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSpecified, -1, _
                             "=", 82120, dTotal, False)
 
         End If
@@ -376,7 +376,7 @@ Partial Public Class GeneratedScript_Pricing
             dTotal = dTotalAdditions
 
             winPMC.SetPriceModValue("Base Price", dTotalAdditions)
-            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSet, -1, _
+            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSpecified, -1, _
                             "=", 82129, dTotal, False)
 
         End If
@@ -390,7 +390,7 @@ Partial Public Class GeneratedScript_Pricing
             dTotal = dTotalAdditions
 
             winPMC.SetPriceModValue("Base Price", dTotalAdditions)
-            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSet, -1, _
+            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSpecified, -1, _
                             "=", 82128, dTotal, False)
 
         End If
@@ -416,7 +416,7 @@ Partial Public Class GeneratedScript_Pricing
             dTotal = dTotalAdditions
 
             winPMC.SetPriceModValue("Base Price", dTotalAdditions)
-            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSet, -1, _
+            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSpecified, -1, _
                             "=", 82099, dTotal, False)
 
         End If
@@ -430,7 +430,7 @@ Partial Public Class GeneratedScript_Pricing
             dTotal = dTotalAdditions
 
             winPMC.SetPriceModValue("Base Price", dTotalAdditions)
-            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSet, -1, _
+            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSpecified, -1, _
                             "=", 82113, dTotal, False)
 
         End If
@@ -550,7 +550,7 @@ Partial Public Class GeneratedScript_Pricing
             dTotal = dTotalAdditions
 
             winPMC.SetPriceModValue("Base Price", dTotalAdditions)
-            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSet, -1, _
+            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSpecified, -1, _
                             "=", 82133, dTotal, False)
 
         End If
@@ -564,7 +564,7 @@ Partial Public Class GeneratedScript_Pricing
             dTotal = dTotalAdditions
 
             winPMC.SetPriceModValue("Base Price", dTotalAdditions)
-            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSet, -1, _
+            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSpecified, -1, _
                             "=", 82132, dTotal, False)
 
         End If
@@ -590,7 +590,7 @@ Partial Public Class GeneratedScript_Pricing
             dTotal = dTotalAdditions
 
             winPMC.SetPriceModValue("Base Price", dTotalAdditions)
-            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSet, -1, _
+            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSpecified, -1, _
                             "=", 82097, dTotal, False)
 
         End If
@@ -604,7 +604,7 @@ Partial Public Class GeneratedScript_Pricing
             dTotal = dTotalAdditions
 
             winPMC.SetPriceModValue("Base Price", dTotalAdditions)
-            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSet, -1, _
+            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSpecified, -1, _
                             "=", 82114, dTotal, False)
 
         End If
@@ -724,7 +724,7 @@ Partial Public Class GeneratedScript_Pricing
             dTotal = dTotalAdditions
 
             winPMC.SetPriceModValue("Base Price", dTotalAdditions)
-            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSet, -1, _
+            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSpecified, -1, _
                             "=", 82135, dTotal, False)
 
         End If
@@ -738,7 +738,7 @@ Partial Public Class GeneratedScript_Pricing
             dTotal = dTotalAdditions
 
             winPMC.SetPriceModValue("Base Price", dTotalAdditions)
-            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSet, -1, _
+            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSpecified, -1, _
                             "=", 82134, dTotal, False)
 
         End If
@@ -766,7 +766,7 @@ Partial Public Class GeneratedScript_Pricing
             dTotal = dTotalAdditions
 
             winPMC.SetPriceModValue("Base Price", dTotalAdditions)
-            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSet, -1, _
+            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSpecified, -1, _
                             "=", 82100, dTotal, False)
 
         End If
@@ -780,7 +780,7 @@ Partial Public Class GeneratedScript_Pricing
             dTotal = dTotalAdditions
 
             winPMC.SetPriceModValue("Base Price", dTotalAdditions)
-            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSet, -1, _
+            AddPricingHistory("Base Price", dTotalAdditions, iUnit, -1, SubUnitTypes.NotSpecified, -1, _
                             "=", 82115, dTotal, False)
 
         End If

@@ -41,7 +41,7 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Bronze Glass", dPriceMod)
             ' Every step in these rules passes its own history id, so the id in the history shows
             ' which branch produced the value.
-            AddPricingHistory("Bronze Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64179, dPreviousPriceMod, False)
+            AddPricingHistory("Bronze Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64179, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(6|11.99) is true
         If winProps.CFNotSet_isTopliteHeight61199 Then
@@ -71,7 +71,7 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Bronze Glass", dPriceMod)
             ' This entry uses the next id after the base entry. Entries for the height ranges use
             ' consecutive ids in range order, 64180 to 64183 here.
-            AddPricingHistory("Bronze Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64180, dPreviousPriceMod, False)
+            AddPricingHistory("Bronze Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64180, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(12|19.99) is true
         If winProps.CFNotSet_isTopliteHeight121999 Then
@@ -90,7 +90,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Bronze Grey Wood H12", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Bronze Glass", dPriceMod)
-            AddPricingHistory("Bronze Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64181, dPreviousPriceMod, False)
+            AddPricingHistory("Bronze Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64181, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(20|27.99) is true
         If winProps.CFNotSet_isTopliteHeight202799 Then
@@ -104,7 +104,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Bronze Grey Wood H20", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Bronze Glass", dPriceMod)
-            AddPricingHistory("Bronze Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64182, dPreviousPriceMod, False)
+            AddPricingHistory("Bronze Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64182, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(28|36) is true
         If winProps.CFNotSet_isTopliteHeight2836 Then
@@ -122,7 +122,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Bronze Grey Wood H28", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Bronze Glass", dPriceMod)
-            AddPricingHistory("Bronze Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64183, dPreviousPriceMod, False)
+            AddPricingHistory("Bronze Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64183, dPreviousPriceMod, False)
         End If
     End Sub
 #End Region
@@ -153,7 +153,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod += 999999
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Low E Argon Glass", dPriceMod)
-            AddPricingHistory("Low E Argon Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64149, dPreviousPriceMod, False)
+            AddPricingHistory("Low E Argon Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64149, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(6|11.99) is true
         If winProps.CFNotSet_isTopliteHeight61199 Then
@@ -169,7 +169,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Wood LowE", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Low E Argon Glass", dPriceMod)
-            AddPricingHistory("Low E Argon Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64150, dPreviousPriceMod, False)
+            AddPricingHistory("Low E Argon Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64150, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(12|19.99) is true
         If winProps.CFNotSet_isTopliteHeight121999 Then
@@ -185,7 +185,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Wood LowE H12", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Low E Argon Glass", dPriceMod)
-            AddPricingHistory("Low E Argon Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64151, dPreviousPriceMod, False)
+            AddPricingHistory("Low E Argon Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64151, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(20|27.99) is true
         If winProps.CFNotSet_isTopliteHeight202799 Then
@@ -199,7 +199,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Wood LowE H20", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Low E Argon Glass", dPriceMod)
-            AddPricingHistory("Low E Argon Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64152, dPreviousPriceMod, False)
+            AddPricingHistory("Low E Argon Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64152, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(28|36) is true
         If winProps.CFNotSet_isTopliteHeight2836 Then
@@ -213,7 +213,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Wood LowE H28", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Low E Argon Glass", dPriceMod)
-            AddPricingHistory("Low E Argon Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64153, dPreviousPriceMod, False)
+            AddPricingHistory("Low E Argon Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64153, dPreviousPriceMod, False)
         End If
     End Sub
 #End Region
@@ -244,7 +244,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod += 999999
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Glue Chip Glass", dPriceMod)
-            AddPricingHistory("Glue Chip Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64164, dPreviousPriceMod, False)
+            AddPricingHistory("Glue Chip Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64164, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(6|11.99) is true
         If winProps.CFNotSet_isTopliteHeight61199 Then
@@ -262,7 +262,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Glue Chip Wood", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Glue Chip Glass", dPriceMod)
-            AddPricingHistory("Glue Chip Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64165, dPreviousPriceMod, False)
+            AddPricingHistory("Glue Chip Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64165, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(12|19.99) is true
         If winProps.CFNotSet_isTopliteHeight121999 Then
@@ -276,7 +276,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Glue Chip Wood H12", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Glue Chip Glass", dPriceMod)
-            AddPricingHistory("Glue Chip Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64166, dPreviousPriceMod, False)
+            AddPricingHistory("Glue Chip Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64166, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(20|27.99) is true
         If winProps.CFNotSet_isTopliteHeight202799 Then
@@ -290,7 +290,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Glue Chip Wood H20", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Glue Chip Glass", dPriceMod)
-            AddPricingHistory("Glue Chip Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64167, dPreviousPriceMod, False)
+            AddPricingHistory("Glue Chip Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64167, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(28|36) is true
         If winProps.CFNotSet_isTopliteHeight2836 Then
@@ -304,7 +304,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Glue Chip Wood H28", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Glue Chip Glass", dPriceMod)
-            AddPricingHistory("Glue Chip Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64168, dPreviousPriceMod, False)
+            AddPricingHistory("Glue Chip Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64168, dPreviousPriceMod, False)
         End If
     End Sub
 #End Region
@@ -334,7 +334,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod += 999999
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Grey Glass", dPriceMod)
-            AddPricingHistory("Grey Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64174, dPreviousPriceMod, False)
+            AddPricingHistory("Grey Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64174, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(6|11.99) is true
         If winProps.CFNotSet_isTopliteHeight61199 Then
@@ -350,7 +350,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Bronze Grey Wood", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Grey Glass", dPriceMod)
-            AddPricingHistory("Grey Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64175, dPreviousPriceMod, False)
+            AddPricingHistory("Grey Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64175, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(12|19.99) is true
         If winProps.CFNotSet_isTopliteHeight121999 Then
@@ -364,7 +364,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Bronze Grey Wood H12", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Grey Glass", dPriceMod)
-            AddPricingHistory("Grey Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64176, dPreviousPriceMod, False)
+            AddPricingHistory("Grey Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64176, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(20|27.99) is true
         If winProps.CFNotSet_isTopliteHeight202799 Then
@@ -378,7 +378,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Bronze Grey Wood H20", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Grey Glass", dPriceMod)
-            AddPricingHistory("Grey Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64177, dPreviousPriceMod, False)
+            AddPricingHistory("Grey Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64177, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(28|36) is true
         If winProps.CFNotSet_isTopliteHeight2836 Then
@@ -392,7 +392,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Bronze Grey Wood H28", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Grey Glass", dPriceMod)
-            AddPricingHistory("Grey Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64178, dPreviousPriceMod, False)
+            AddPricingHistory("Grey Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64178, dPreviousPriceMod, False)
         End If
     End Sub
 #End Region
@@ -423,7 +423,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod += 999999
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Pinhead Glass", dPriceMod)
-            AddPricingHistory("Pinhead Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64214, dPreviousPriceMod, False)
+            AddPricingHistory("Pinhead Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64214, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(6|11.99) is true
         If winProps.CFNotSet_isTopliteHeight61199 Then
@@ -441,7 +441,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Pinhead Wood", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Pinhead Glass", dPriceMod)
-            AddPricingHistory("Pinhead Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64215, dPreviousPriceMod, False)
+            AddPricingHistory("Pinhead Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64215, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(12|19.99) is true
         If winProps.CFNotSet_isTopliteHeight121999 Then
@@ -455,7 +455,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Pinhead Wood H12", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Pinhead Glass", dPriceMod)
-            AddPricingHistory("Pinhead Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64216, dPreviousPriceMod, False)
+            AddPricingHistory("Pinhead Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64216, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(20|27.99) is true
         If winProps.CFNotSet_isTopliteHeight202799 Then
@@ -469,7 +469,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Pinhead Wood H20", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Pinhead Glass", dPriceMod)
-            AddPricingHistory("Pinhead Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64217, dPreviousPriceMod, False)
+            AddPricingHistory("Pinhead Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64217, dPreviousPriceMod, False)
         End If
         ' If custom condition isTopliteHeight(28|36) is true
         If winProps.CFNotSet_isTopliteHeight2836 Then
@@ -483,7 +483,7 @@ Partial Public Class GeneratedScript_Pricing
             dPriceMod = DataAccess.LookupPricingDim("Transom Rect Pinhead Wood H28", "0", dPriceMod, 0, rc, m_iPriceBookID)
             dPreviousPriceMod = dPriceMod
             winPMC.SetPriceModValue("Pinhead Glass", dPriceMod)
-            AddPricingHistory("Pinhead Glass", dPriceMod, iUnit, -1, SubUnitTypes.None, -1, "=", 64218, dPreviousPriceMod, False)
+            AddPricingHistory("Pinhead Glass", dPriceMod, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64218, dPreviousPriceMod, False)
         End If
     End Sub
 #End Region

@@ -31,7 +31,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue += 999999
             appliedValue = modValue
             winPMC.SetPriceModValue("Sandblast Glass", modValue)
-            AddPricingHistory("Sandblast Glass", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64154, appliedValue, False)
+            AddPricingHistory("Sandblast Glass", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64154, appliedValue, False)
         End If
         ' The band test is evaluated once and cached on winProps through the NotSet flag. The
         ' Triple Thermo routine reads the same flags, so whichever routine runs first makes
@@ -56,7 +56,7 @@ Partial Public Class GeneratedScript_Pricing
             ' along with the price mod name.
             appliedValue = modValue
             winPMC.SetPriceModValue("Sandblast Glass", modValue)
-            AddPricingHistory("Sandblast Glass", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64155, appliedValue, False)
+            AddPricingHistory("Sandblast Glass", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64155, appliedValue, False)
         End If
         If winProps.CFNotSet_isTopliteHeight121999 Then
             winProps.CF_isTopliteHeight121999 = CustomCondition("isTopliteHeight(12|19.99)", New NonCS_Pricing.CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -67,7 +67,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue = DataAccess.LookupPricingDim("Transom Rect Sandblast Wood H12", "0", modValue, 0, Nothing, m_iPriceBookID)
             appliedValue = modValue
             winPMC.SetPriceModValue("Sandblast Glass", modValue)
-            AddPricingHistory("Sandblast Glass", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64156, appliedValue, False)
+            AddPricingHistory("Sandblast Glass", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64156, appliedValue, False)
         End If
         If winProps.CFNotSet_isTopliteHeight202799 Then
             winProps.CF_isTopliteHeight202799 = CustomCondition("isTopliteHeight(20|27.99)", New NonCS_Pricing.CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -78,7 +78,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue = DataAccess.LookupPricingDim("Transom Rect Sandblast Wood H20", "0", modValue, 0, Nothing, m_iPriceBookID)
             appliedValue = modValue
             winPMC.SetPriceModValue("Sandblast Glass", modValue)
-            AddPricingHistory("Sandblast Glass", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64157, appliedValue, False)
+            AddPricingHistory("Sandblast Glass", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64157, appliedValue, False)
         End If
         If winProps.CFNotSet_isTopliteHeight2836 Then
             winProps.CF_isTopliteHeight2836 = CustomCondition("isTopliteHeight(28|36)", New NonCS_Pricing.CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -89,7 +89,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue = DataAccess.LookupPricingDim("Transom Rect Sandblast Wood H28", "0", modValue, 0, Nothing, m_iPriceBookID)
             appliedValue = modValue
             winPMC.SetPriceModValue("Sandblast Glass", modValue)
-            AddPricingHistory("Sandblast Glass", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64158, appliedValue, False)
+            AddPricingHistory("Sandblast Glass", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64158, appliedValue, False)
         End If
     End Sub
 
@@ -108,7 +108,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue += 999999
             appliedValue = modValue
             winPMC.SetPriceModValue("Triple Thermo", modValue)
-            AddPricingHistory("Triple Thermo", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64276, appliedValue, False)
+            AddPricingHistory("Triple Thermo", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64276, appliedValue, False)
         End If
         If winProps.CFNotSet_isTopliteHeight61199 Then
             winProps.CF_isTopliteHeight61199 = CustomCondition("isTopliteHeight(6|11.99)", New NonCS_Pricing.CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -119,7 +119,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue = DataAccess.LookupPricingDim("Transom Rect Triple LowE Wood", "0", modValue, 0, Nothing, m_iPriceBookID)
             appliedValue = modValue
             winPMC.SetPriceModValue("Triple Thermo", modValue)
-            AddPricingHistory("Triple Thermo", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64277, appliedValue, False)
+            AddPricingHistory("Triple Thermo", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64277, appliedValue, False)
         End If
         If winProps.CFNotSet_isTopliteHeight121999 Then
             winProps.CF_isTopliteHeight121999 = CustomCondition("isTopliteHeight(12|19.99)", New NonCS_Pricing.CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -130,7 +130,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue = DataAccess.LookupPricingDim("Transom Rect Triple LowE Wood H12", "0", modValue, 0, Nothing, m_iPriceBookID)
             appliedValue = modValue
             winPMC.SetPriceModValue("Triple Thermo", modValue)
-            AddPricingHistory("Triple Thermo", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64278, appliedValue, False)
+            AddPricingHistory("Triple Thermo", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64278, appliedValue, False)
         End If
         If winProps.CFNotSet_isTopliteHeight202799 Then
             winProps.CF_isTopliteHeight202799 = CustomCondition("isTopliteHeight(20|27.99)", New NonCS_Pricing.CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -141,7 +141,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue = DataAccess.LookupPricingDim("Transom Rect Triple LowE Wood H20", "0", modValue, 0, Nothing, m_iPriceBookID)
             appliedValue = modValue
             winPMC.SetPriceModValue("Triple Thermo", modValue)
-            AddPricingHistory("Triple Thermo", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64279, appliedValue, False)
+            AddPricingHistory("Triple Thermo", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64279, appliedValue, False)
         End If
         If winProps.CFNotSet_isTopliteHeight2836 Then
             winProps.CF_isTopliteHeight2836 = CustomCondition("isTopliteHeight(28|36)", New NonCS_Pricing.CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -152,7 +152,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue = DataAccess.LookupPricingDim("Transom Rect Triple LowE Wood H28", "0", modValue, 0, Nothing, m_iPriceBookID)
             appliedValue = modValue
             winPMC.SetPriceModValue("Triple Thermo", modValue)
-            AddPricingHistory("Triple Thermo", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64280, appliedValue, False)
+            AddPricingHistory("Triple Thermo", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64280, appliedValue, False)
         End If
     End Sub
 
@@ -173,7 +173,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue = DataAccess.LookupPricingDim("Transom Rect Base Price 4-5", "0", modValue, 0, Nothing, m_iPriceBookID)
             appliedValue = modValue
             winPMC.SetPriceModValue("Base Price", modValue)
-            AddPricingHistory("Base Price", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64115, appliedValue, False)
+            AddPricingHistory("Base Price", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64115, appliedValue, False)
         End If
         ' This test runs after the 4-5 test. If the two answers fall into different groups,
         ' the 6-7 price overwrites the 4-5 price, and both appear in the pricing history.
@@ -182,7 +182,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue = DataAccess.LookupPricingDim("Transom Rect Base Price 6-7", "0", modValue, 0, Nothing, m_iPriceBookID)
             appliedValue = modValue
             winPMC.SetPriceModValue("Base Price", modValue)
-            AddPricingHistory("Base Price", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64120, appliedValue, False)
+            AddPricingHistory("Base Price", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64120, appliedValue, False)
         End If
     End Sub
 
@@ -198,7 +198,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue = DataAccess.LookupPricingDim("Transom Rect Base Price 4-5 H12", "0", modValue, 0, Nothing, m_iPriceBookID)
             appliedValue = modValue
             winPMC.SetPriceModValue("Base Price", modValue)
-            AddPricingHistory("Base Price", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64117, appliedValue, False)
+            AddPricingHistory("Base Price", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64117, appliedValue, False)
         End If
         ' This test runs after the 4-5 test, so the 6-7 price wins when both groups match.
         If winProps.QV25_Frame_JambWidthAnswer = "6 5/8"" (Standard Jamb Width - No Extension)" OrElse winProps.QV25_Frame_JambWidthAnswer = "7 1/4"" (Standard Jamb Width - No Extension)" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/4""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/2""" Then
@@ -206,7 +206,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue = DataAccess.LookupPricingDim("Transom Rect Base Price 6-7 H12", "0", modValue, 0, Nothing, m_iPriceBookID)
             appliedValue = modValue
             winPMC.SetPriceModValue("Base Price", modValue)
-            AddPricingHistory("Base Price", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64121, appliedValue, False)
+            AddPricingHistory("Base Price", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64121, appliedValue, False)
         End If
     End Sub
 
@@ -222,7 +222,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue = DataAccess.LookupPricingDim("Transom Rect Base Price 4-5 H20", "0", modValue, 0, Nothing, m_iPriceBookID)
             appliedValue = modValue
             winPMC.SetPriceModValue("Base Price", modValue)
-            AddPricingHistory("Base Price", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64118, appliedValue, False)
+            AddPricingHistory("Base Price", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64118, appliedValue, False)
         End If
         ' This test runs after the 4-5 test, so the 6-7 price wins when both groups match.
         If winProps.QV25_Frame_JambWidthAnswer = "6 5/8"" (Standard Jamb Width - No Extension)" OrElse winProps.QV25_Frame_JambWidthAnswer = "7 1/4"" (Standard Jamb Width - No Extension)" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/4""" OrElse winProps.QV39_Frame_BaseJambDepthAnswer = "7 1/2""" Then
@@ -230,7 +230,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue = DataAccess.LookupPricingDim("Transom Rect Base Price 6-7 H20", "0", modValue, 0, Nothing, m_iPriceBookID)
             appliedValue = modValue
             winPMC.SetPriceModValue("Base Price", modValue)
-            AddPricingHistory("Base Price", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64122, appliedValue, False)
+            AddPricingHistory("Base Price", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64122, appliedValue, False)
         End If
     End Sub
 
@@ -246,7 +246,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue = DataAccess.LookupPricingDim("Transom Rect Base Price 4-5 H28", "0", modValue, 0, Nothing, m_iPriceBookID)
             appliedValue = modValue
             winPMC.SetPriceModValue("Base Price", modValue)
-            AddPricingHistory("Base Price", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64119, appliedValue, False)
+            AddPricingHistory("Base Price", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64119, appliedValue, False)
         End If
         ' This test runs after the 4-5 test, so the 6-7 price wins when both groups match.
         ' Each answer must match one of the listed strings exactly to be counted.
@@ -255,7 +255,7 @@ Partial Public Class GeneratedScript_Pricing
             modValue = DataAccess.LookupPricingDim("Transom Rect Base Price 6-7 H28", "0", modValue, 0, Nothing, m_iPriceBookID)
             appliedValue = modValue
             winPMC.SetPriceModValue("Base Price", modValue)
-            AddPricingHistory("Base Price", modValue, iUnit, -1, SubUnitTypes.None, -1, "=", 64123, appliedValue, False)
+            AddPricingHistory("Base Price", modValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 64123, appliedValue, False)
         End If
     End Sub
 

@@ -96,7 +96,7 @@ Partial Public Class GeneratedScript_Pricing
 
                 ' The rounded width replaces sMod. From here on, sMod holds the capping price read
                 ' from the table for the 0–9.75 jamb range.
-                sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Interior Capping 9", "0", sMod, 0.0F, PricingReturnCodes.kOk, m_iPriceBookID)
+                sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Interior Capping 9", "0", sMod, 0.0F, PricingReturnCodes.NoRound, m_iPriceBookID)
                 dResDec = sMod
                 winPMC.SetPriceModValue("Interior Capping", sMod)
                 AddPricingHistory("Interior Capping", sMod, iUnit, -1, -1, -1, "=", 64195, dResDec, False)
@@ -119,7 +119,7 @@ Partial Public Class GeneratedScript_Pricing
                 sMod = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.FGV, RoundingDirections.kRoundClosest, 1 / 100.0F, RoundingDirections.kRoundClosest, 1 / 100.0F, "Frame Width")
 
                 ' This has the same width rounding as the first range but uses the 10-13 table.
-                sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Interior Capping 10-13", "0", sMod, 0.0F, PricingReturnCodes.kOk, m_iPriceBookID)
+                sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Interior Capping 10-13", "0", sMod, 0.0F, PricingReturnCodes.NoRound, m_iPriceBookID)
                 dResDec = sMod
                 winPMC.SetPriceModValue("Interior Capping", sMod)
                 AddPricingHistory("Interior Capping", sMod, iUnit, -1, -1, -1, "=", 64196, dResDec, False)
@@ -166,7 +166,7 @@ Partial Public Class GeneratedScript_Pricing
 
             ' Each height bracket has its own table, and this one covers the lowest bracket.
             ' Bronze and Grey share these tables.
-            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Bronze Grey", "0", sMod, 0.0F, PricingReturnCodes.kOk, m_iPriceBookID)
+            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Bronze Grey", "0", sMod, 0.0F, PricingReturnCodes.NoRound, m_iPriceBookID)
             dResDec = sMod
             winPMC.SetPriceModValue("Bronze Glass", sMod)
             AddPricingHistory("Bronze Glass", sMod, iUnit, -1, -1, -1, "=", 64190, dResDec, False)
@@ -185,7 +185,7 @@ Partial Public Class GeneratedScript_Pricing
 
             sMod = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.FGV, RoundingDirections.kRoundClosest, 1 / 100.0F, RoundingDirections.kRoundClosest, 1 / 100.0F, "Frame Width")
 
-            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Bronze Grey H12", "0", sMod, 0.0F, PricingReturnCodes.kOk, m_iPriceBookID)
+            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Bronze Grey H12", "0", sMod, 0.0F, PricingReturnCodes.NoRound, m_iPriceBookID)
             dResDec = sMod
             winPMC.SetPriceModValue("Bronze Glass", sMod)
             AddPricingHistory("Bronze Glass", sMod, iUnit, -1, -1, -1, "=", 64191, dResDec, False)
@@ -202,7 +202,7 @@ Partial Public Class GeneratedScript_Pricing
 
             sMod = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.FGV, RoundingDirections.kRoundClosest, 1 / 100.0F, RoundingDirections.kRoundClosest, 1 / 100.0F, "Frame Width")
 
-            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Bronze Grey H20", "0", sMod, 0.0F, PricingReturnCodes.kOk, m_iPriceBookID)
+            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Bronze Grey H20", "0", sMod, 0.0F, PricingReturnCodes.NoRound, m_iPriceBookID)
             dResDec = sMod
             winPMC.SetPriceModValue("Bronze Glass", sMod)
             AddPricingHistory("Bronze Glass", sMod, iUnit, -1, -1, -1, "=", 64192, dResDec, False)
@@ -219,7 +219,7 @@ Partial Public Class GeneratedScript_Pricing
 
             sMod = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.FGV, RoundingDirections.kRoundClosest, 1 / 100.0F, RoundingDirections.kRoundClosest, 1 / 100.0F, "Frame Width")
 
-            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Bronze Grey H28", "0", sMod, 0.0F, PricingReturnCodes.kOk, m_iPriceBookID)
+            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Bronze Grey H28", "0", sMod, 0.0F, PricingReturnCodes.NoRound, m_iPriceBookID)
             dResDec = sMod
             winPMC.SetPriceModValue("Bronze Glass", sMod)
             AddPricingHistory("Bronze Glass", sMod, iUnit, -1, -1, -1, "=", 64193, dResDec, False)
@@ -263,7 +263,7 @@ Partial Public Class GeneratedScript_Pricing
 
             ' The LowE tables are separate from the Bronze/Grey tables, so the same width can
             ' price differently.
-            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect LowE", "0", sMod, 0.0F, PricingReturnCodes.kOk, m_iPriceBookID)
+            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect LowE", "0", sMod, 0.0F, PricingReturnCodes.NoRound, m_iPriceBookID)
             dResDec = sMod
             winPMC.SetPriceModValue("Low E Argon Glass", sMod)
             AddPricingHistory("Low E Argon Glass", sMod, iUnit, -1, -1, -1, "=", 64145, dResDec, False)
@@ -280,7 +280,7 @@ Partial Public Class GeneratedScript_Pricing
 
             sMod = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.FGV, RoundingDirections.kRoundClosest, 1 / 100.0F, RoundingDirections.kRoundClosest, 1 / 100.0F, "Frame Width")
 
-            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect LowE H12", "0", sMod, 0.0F, PricingReturnCodes.kOk, m_iPriceBookID)
+            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect LowE H12", "0", sMod, 0.0F, PricingReturnCodes.NoRound, m_iPriceBookID)
             dResDec = sMod
             winPMC.SetPriceModValue("Low E Argon Glass", sMod)
             AddPricingHistory("Low E Argon Glass", sMod, iUnit, -1, -1, -1, "=", 64146, dResDec, False)
@@ -297,7 +297,7 @@ Partial Public Class GeneratedScript_Pricing
 
             sMod = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.FGV, RoundingDirections.kRoundClosest, 1 / 100.0F, RoundingDirections.kRoundClosest, 1 / 100.0F, "Frame Width")
 
-            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect LowE H20", "0", sMod, 0.0F, PricingReturnCodes.kOk, m_iPriceBookID)
+            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect LowE H20", "0", sMod, 0.0F, PricingReturnCodes.NoRound, m_iPriceBookID)
             dResDec = sMod
             winPMC.SetPriceModValue("Low E Argon Glass", sMod)
             AddPricingHistory("Low E Argon Glass", sMod, iUnit, -1, -1, -1, "=", 64147, dResDec, False)
@@ -314,7 +314,7 @@ Partial Public Class GeneratedScript_Pricing
 
             sMod = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.FGV, RoundingDirections.kRoundClosest, 1 / 100.0F, RoundingDirections.kRoundClosest, 1 / 100.0F, "Frame Width")
 
-            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect LowE H28", "0", sMod, 0.0F, PricingReturnCodes.kOk, m_iPriceBookID)
+            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect LowE H28", "0", sMod, 0.0F, PricingReturnCodes.NoRound, m_iPriceBookID)
             dResDec = sMod
             winPMC.SetPriceModValue("Low E Argon Glass", sMod)
             AddPricingHistory("Low E Argon Glass", sMod, iUnit, -1, -1, -1, "=", 64148, dResDec, False)
@@ -355,7 +355,7 @@ Partial Public Class GeneratedScript_Pricing
             sMod = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.FGV, RoundingDirections.kRoundClosest, 1 / 100.0F, RoundingDirections.kRoundClosest, 1 / 100.0F, "Frame Width")
 
             ' This is the table shared with Bronze. A price change there affects both glass types.
-            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Bronze Grey", "0", sMod, 0.0F, PricingReturnCodes.kOk, m_iPriceBookID)
+            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Bronze Grey", "0", sMod, 0.0F, PricingReturnCodes.NoRound, m_iPriceBookID)
             dResDec = sMod
             winPMC.SetPriceModValue("Grey Glass", sMod)
             AddPricingHistory("Grey Glass", sMod, iUnit, -1, -1, -1, "=", 64185, dResDec, False)
@@ -372,7 +372,7 @@ Partial Public Class GeneratedScript_Pricing
 
             sMod = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.FGV, RoundingDirections.kRoundClosest, 1 / 100.0F, RoundingDirections.kRoundClosest, 1 / 100.0F, "Frame Width")
 
-            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Bronze Grey H12", "0", sMod, 0.0F, PricingReturnCodes.kOk, m_iPriceBookID)
+            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Bronze Grey H12", "0", sMod, 0.0F, PricingReturnCodes.NoRound, m_iPriceBookID)
             dResDec = sMod
             winPMC.SetPriceModValue("Grey Glass", sMod)
             AddPricingHistory("Grey Glass", sMod, iUnit, -1, -1, -1, "=", 64186, dResDec, False)
@@ -389,7 +389,7 @@ Partial Public Class GeneratedScript_Pricing
 
             sMod = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.FGV, RoundingDirections.kRoundClosest, 1 / 100.0F, RoundingDirections.kRoundClosest, 1 / 100.0F, "Frame Width")
 
-            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Bronze Grey H20", "0", sMod, 0.0F, PricingReturnCodes.kOk, m_iPriceBookID)
+            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Bronze Grey H20", "0", sMod, 0.0F, PricingReturnCodes.NoRound, m_iPriceBookID)
             dResDec = sMod
             winPMC.SetPriceModValue("Grey Glass", sMod)
             AddPricingHistory("Grey Glass", sMod, iUnit, -1, -1, -1, "=", 64187, dResDec, False)
@@ -406,7 +406,7 @@ Partial Public Class GeneratedScript_Pricing
 
             sMod = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.FGV, RoundingDirections.kRoundClosest, 1 / 100.0F, RoundingDirections.kRoundClosest, 1 / 100.0F, "Frame Width")
 
-            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Bronze Grey H28", "0", sMod, 0.0F, PricingReturnCodes.kOk, m_iPriceBookID)
+            sMod = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Bronze Grey H28", "0", sMod, 0.0F, PricingReturnCodes.NoRound, m_iPriceBookID)
             dResDec = sMod
             winPMC.SetPriceModValue("Grey Glass", sMod)
             AddPricingHistory("Grey Glass", sMod, iUnit, -1, -1, -1, "=", 64188, dResDec, False)

@@ -66,7 +66,7 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Base Price", fBasePrice)
             ' History is added after SetPriceModValue, so it records the value just stored.
             ' The number after "=" is different for every block in all four methods.
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66041, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66041, f, False)
         End If
         If winProps.CFNotSet_isTopliteJamb63758825 Then
             winProps.CF_isTopliteJamb63758825 = CustomCondition("isTopliteJamb(6.375|8.825)", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -81,7 +81,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = DataAccess.LookupPricingDim("Transom Rect Base Hybrid 6-8 ", "0", f, 0, dsReturnCode, m_iPriceBookID)
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66047, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66047, f, False)
         End If
         If winProps.CFNotSet_isTopliteJamb9975 Then
             winProps.CF_isTopliteJamb9975 = CustomCondition("isTopliteJamb(9|9.75)", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -96,7 +96,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = DataAccess.LookupPricingDim("Transom Rect Base Hybrid 9", "0", f, 0, dsReturnCode, m_iPriceBookID)
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66046, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66046, f, False)
         End If
         If winProps.CFNotSet_isTopliteJamb9825115 Then
             winProps.CF_isTopliteJamb9825115 = CustomCondition("isTopliteJamb(9.825|11.5)", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -110,7 +110,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = DataAccess.LookupPricingDim("Transom Rect Base Hybrid 10-11", "0", f, 0, dsReturnCode, m_iPriceBookID)
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66045, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66045, f, False)
         End If
         If winProps.CFNotSet_isTopliteJamb11625135 Then
             winProps.CF_isTopliteJamb11625135 = CustomCondition("isTopliteJamb(11.625|13.5)", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -124,7 +124,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = DataAccess.LookupPricingDim("Transom Rect Base Hybrid 12-13", "0", f, 0, dsReturnCode, m_iPriceBookID)
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66044, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66044, f, False)
         End If
 
     End Sub
@@ -164,7 +164,7 @@ Partial Public Class GeneratedScript_Pricing
             ' As above, the price replaces the width in f before the history call.
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66053, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66053, f, False)
         End If
         If winProps.CFNotSet_isTopliteJamb63758825 Then
             winProps.CF_isTopliteJamb63758825 = CustomCondition("isTopliteJamb(6.375|8.825)", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -178,7 +178,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = DataAccess.LookupPricingDim("Transom Rect Base Hybrid 6-8 H12", "0", f, 0, dsReturnCode, m_iPriceBookID)
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66052, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66052, f, False)
         End If
         If winProps.CFNotSet_isTopliteJamb9975 Then
             winProps.CF_isTopliteJamb9975 = CustomCondition("isTopliteJamb(9|9.75)", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -192,7 +192,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = DataAccess.LookupPricingDim("Transom Rect Base Hybrid 9 H12", "0", f, 0, dsReturnCode, m_iPriceBookID)
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66051, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66051, f, False)
         End If
         If winProps.CFNotSet_isTopliteJamb9825115 Then
             winProps.CF_isTopliteJamb9825115 = CustomCondition("isTopliteJamb(9.825|11.5)", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -206,7 +206,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = DataAccess.LookupPricingDim("Transom Rect Base Hybrid 10-11 H12", "0", f, 0, dsReturnCode, m_iPriceBookID)
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66050, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66050, f, False)
         End If
         If winProps.CFNotSet_isTopliteJamb11625135 Then
             winProps.CF_isTopliteJamb11625135 = CustomCondition("isTopliteJamb(11.625|13.5)", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -220,7 +220,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = DataAccess.LookupPricingDim("Transom Rect Base Hybrid 12-13 H12", "0", f, 0, dsReturnCode, m_iPriceBookID)
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66049, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66049, f, False)
         End If
 
     End Sub
@@ -257,7 +257,7 @@ Partial Public Class GeneratedScript_Pricing
             ' As above, the price replaces the width in f before the history call.
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66059, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66059, f, False)
         End If
         If winProps.CFNotSet_isTopliteJamb63758825 Then
             winProps.CF_isTopliteJamb63758825 = CustomCondition("isTopliteJamb(6.375|8.825)", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -271,7 +271,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = DataAccess.LookupPricingDim("Transom Rect Base Hybrid 6-8 H20", "0", f, 0, dsReturnCode, m_iPriceBookID)
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66058, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66058, f, False)
         End If
         If winProps.CFNotSet_isTopliteJamb9975 Then
             winProps.CF_isTopliteJamb9975 = CustomCondition("isTopliteJamb(9|9.75)", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -285,7 +285,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = DataAccess.LookupPricingDim("Transom Rect Base Hybrid 9 H20", "0", f, 0, dsReturnCode, m_iPriceBookID)
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66057, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66057, f, False)
         End If
         If winProps.CFNotSet_isTopliteJamb9825115 Then
             winProps.CF_isTopliteJamb9825115 = CustomCondition("isTopliteJamb(9.825|11.5)", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -299,7 +299,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = DataAccess.LookupPricingDim("Transom Rect Base Hybrid 10-11 H20", "0", f, 0, dsReturnCode, m_iPriceBookID)
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66056, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66056, f, False)
         End If
         If winProps.CFNotSet_isTopliteJamb11625135 Then
             winProps.CF_isTopliteJamb11625135 = CustomCondition("isTopliteJamb(11.625|13.5)", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -313,7 +313,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = DataAccess.LookupPricingDim("Transom Rect Base Hybrid 12-13 H20", "0", f, 0, dsReturnCode, m_iPriceBookID)
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66055, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66055, f, False)
         End If
 
     End Sub
@@ -350,7 +350,7 @@ Partial Public Class GeneratedScript_Pricing
             ' As above, the price replaces the width in f before the history call.
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66065, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66065, f, False)
         End If
         If winProps.CFNotSet_isTopliteJamb63758825 Then
             winProps.CF_isTopliteJamb63758825 = CustomCondition("isTopliteJamb(6.375|8.825)", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -364,7 +364,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = DataAccess.LookupPricingDim("Transom Rect Base Hybrid 6-8 H28", "0", f, 0, dsReturnCode, m_iPriceBookID)
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66064, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66064, f, False)
         End If
         If winProps.CFNotSet_isTopliteJamb9975 Then
             winProps.CF_isTopliteJamb9975 = CustomCondition("isTopliteJamb(9|9.75)", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -378,7 +378,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = DataAccess.LookupPricingDim("Transom Rect Base Hybrid 9 H28", "0", f, 0, dsReturnCode, m_iPriceBookID)
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66063, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66063, f, False)
         End If
         If winProps.CFNotSet_isTopliteJamb9825115 Then
             winProps.CF_isTopliteJamb9825115 = CustomCondition("isTopliteJamb(9.825|11.5)", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -392,7 +392,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = DataAccess.LookupPricingDim("Transom Rect Base Hybrid 10-11 H28", "0", f, 0, dsReturnCode, m_iPriceBookID)
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66062, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66062, f, False)
         End If
         If winProps.CFNotSet_isTopliteJamb11625135 Then
             winProps.CF_isTopliteJamb11625135 = CustomCondition("isTopliteJamb(11.625|13.5)", New CustomPricingConditionParam(winPMC, m_iPriceBookID))
@@ -408,7 +408,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = DataAccess.LookupPricingDim("Transom Rect Base Hybrid 12-13 H28", "0", f, 0, dsReturnCode, m_iPriceBookID)
             f = fBasePrice
             winPMC.SetPriceModValue("Base Price", fBasePrice)
-            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NONE, -1, "=", 66061, f, False)
+            AddPricingHistory("Base Price", fBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66061, f, False)
         End If
 
     End Sub

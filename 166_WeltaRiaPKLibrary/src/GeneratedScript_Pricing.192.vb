@@ -54,7 +54,7 @@ Partial Public Class GeneratedScript_Pricing
             calculated_value = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingAttr(sPriceModName, "0", sOption, sSQOption, m_iPriceBookID)
             value = calculated_value
             m_CommonPriceMods.SetPriceModValue("Paint - Installation Moulding", calculated_value)
-            AddPricingHistory("Paint - Installation Moulding", calculated_value, -1, -1, SubUnitTypes.NotSet, -1, "=", 74834, value, False)
+            AddPricingHistory("Paint - Installation Moulding", calculated_value, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 74834, value, False)
         End If
 
         If ((winInfo.iPConf <> 0) AndAlso (winInfo.QV24_Frame_PVCMultipurposemouldingAnswer <> "No Door Stopper") AndAlso (winInfo.QV24_Frame_PVCMultipurposemouldingAnswer <> "No Multipurpose Moulding") AndAlso (winInfo.QV24_Frame_PVCMultipurposemouldingAnswer <> "Unanswered") AndAlso (winInfo.QV66_ColorFinish_PaintAnswer = "Yes (Exterior and Interior Same)") AndAlso (winInfo.QV67_ColorFinish_PaintColorAnswer <> "White #137") AndAlso (winInfo.QV67_ColorFinish_PaintColorAnswer <> "White #141")) OrElse
@@ -67,7 +67,7 @@ Partial Public Class GeneratedScript_Pricing
             calculated_value = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingAttr(sPriceModName, "0", sOption, sSQOption, m_iPriceBookID)
             value = calculated_value
             m_CommonPriceMods.SetPriceModValue("Paint - Installation Moulding", calculated_value)
-            AddPricingHistory("Paint - Installation Moulding", calculated_value, -1, -1, SubUnitTypes.NotSet, -1, "=", 74835, value, False)
+            AddPricingHistory("Paint - Installation Moulding", calculated_value, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 74835, value, False)
         End If
 
         If ((winInfo.QV15_UnitType_DirectSetSideliteOptionsAnswer <> "Unanswered") AndAlso IsVisible(winInfo.Q15_UnitType_DirectSetSideliteOptions) AndAlso (winInfo.QV15_UnitType_DirectSetSideliteOptionsAnswer <> "Steel Sidelite") AndAlso IsVisible(winInfo.Q15_UnitType_DirectSetSideliteOptions) AndAlso (winInfo.QV15_UnitType_DirectSetSideliteOptionsAnswer <> "PVC Direct Set") AndAlso IsVisible(winInfo.Q15_UnitType_DirectSetSideliteOptions) AndAlso (winInfo.QV15_UnitType_DirectSetSideliteOptionsAnswer <> "Full Lite") AndAlso IsVisible(winInfo.Q15_UnitType_DirectSetSideliteOptions) AndAlso (winInfo.QV69_ColorFinish_ExteriorPaintColorAnswer = "Exterior painted different colors") AndAlso IsVisible(winInfo.Q69_ColorFinish_ExteriorPaintColor)) OrElse
@@ -79,7 +79,7 @@ Partial Public Class GeneratedScript_Pricing
             value = 152
             calculated_value = value
             m_CommonPriceMods.SetPriceModValue("Paint - Kick Panel", value)
-            AddPricingHistory("Paint - Kick Panel", value, -1, -1, SubUnitTypes.NotSet, -1, "=", 71643, calculated_value, False)
+            AddPricingHistory("Paint - Kick Panel", value, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 71643, calculated_value, False)
         End If
 
         'ITERATE THROUGH WINDOWS
@@ -109,7 +109,7 @@ Partial Public Class GeneratedScript_Pricing
                 value = 570
                 calculated_value = value
                 pmc.SetPriceModValue("Screen", value)
-                AddPricingHistory("Screen", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "=", 71235, calculated_value, False)
+                AddPricingHistory("Screen", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "=", 71235, calculated_value, False)
             End If
 
             'Screen - Screen
@@ -118,7 +118,7 @@ Partial Public Class GeneratedScript_Pricing
                 value = 1140
                 calculated_value = value
                 pmc.SetPriceModValue("Screen", value)
-                AddPricingHistory("Screen", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "=", 71236, calculated_value, False)
+                AddPricingHistory("Screen", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "=", 71236, calculated_value, False)
             End If
 
             'Custom Height Screen - Custom Height Screen
@@ -130,7 +130,7 @@ Partial Public Class GeneratedScript_Pricing
                 value = 327
                 calculated_value = value
                 pmc.SetPriceModValue("Custom Height Screen", value)
-                AddPricingHistory("Custom Height Screen", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "=", 71237, calculated_value, False)
+                AddPricingHistory("Custom Height Screen", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "=", 71237, calculated_value, False)
             End If
 
             'Custom Height Screen - Custom Height Screen
@@ -139,7 +139,7 @@ Partial Public Class GeneratedScript_Pricing
                 value = 654
                 calculated_value = value
                 pmc.SetPriceModValue("Custom Height Screen", value)
-                AddPricingHistory("Custom Height Screen", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "=", 71238, calculated_value, False)
+                AddPricingHistory("Custom Height Screen", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "=", 71238, calculated_value, False)
             End If
 
             'Stain Charges - Stain Charges
@@ -172,7 +172,7 @@ Partial Public Class GeneratedScript_Pricing
                 calculated_value = value
                 value += pmc.GetPriceModValue("Stain Charges")
                 pmc.SetPriceModValue("Stain Charges", value)
-                AddPricingHistory("Stain Charges", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "+", 71535, calculated_value, False)
+                AddPricingHistory("Stain Charges", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "+", 71535, calculated_value, False)
             End If
 
             'Stain Charges - Stain Charges
@@ -200,7 +200,7 @@ Partial Public Class GeneratedScript_Pricing
                 calculated_value = value
                 value += pmc.GetPriceModValue("Stain Charges")
                 pmc.SetPriceModValue("Stain Charges", value)
-                AddPricingHistory("Stain Charges", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "+", 74829, calculated_value, False)
+                AddPricingHistory("Stain Charges", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "+", 74829, calculated_value, False)
             End If
 
             'Stain Charges - Stain Charges
@@ -246,7 +246,7 @@ Partial Public Class GeneratedScript_Pricing
                 calculated_value = value
                 value += pmc.GetPriceModValue("Stain Charges")
                 pmc.SetPriceModValue("Stain Charges", value)
-                AddPricingHistory("Stain Charges", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "+", 71536, calculated_value, False)
+                AddPricingHistory("Stain Charges", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "+", 71536, calculated_value, False)
             End If
 
             'Stain Charges - Stain Charges
@@ -263,7 +263,7 @@ Partial Public Class GeneratedScript_Pricing
                 calculated_value = value
                 value += pmc.GetPriceModValue("Stain Charges")
                 pmc.SetPriceModValue("Stain Charges", value)
-                AddPricingHistory("Stain Charges", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "+", 71537, calculated_value, False)
+                AddPricingHistory("Stain Charges", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "+", 71537, calculated_value, False)
             End If
 
             'Stain Charges - Stain Charges
@@ -295,7 +295,7 @@ Partial Public Class GeneratedScript_Pricing
                 calculated_value = value
                 value += pmc.GetPriceModValue("Stain Charges")
                 pmc.SetPriceModValue("Stain Charges", value)
-                AddPricingHistory("Stain Charges", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "+", 71538, calculated_value, False)
+                AddPricingHistory("Stain Charges", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "+", 71538, calculated_value, False)
             End If
 
             'Stain Charges - Stain Charges
@@ -347,7 +347,7 @@ Partial Public Class GeneratedScript_Pricing
                 calculated_value = value
                 value += pmc.GetPriceModValue("Stain Charges")
                 pmc.SetPriceModValue("Stain Charges", value)
-                AddPricingHistory("Stain Charges", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "+", 71539, calculated_value, False)
+                AddPricingHistory("Stain Charges", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "+", 71539, calculated_value, False)
             End If
 
             'Stain Charges - Stain Charges
@@ -358,7 +358,7 @@ Partial Public Class GeneratedScript_Pricing
                 value = 0
                 calculated_value = value
                 pmc.SetPriceModValue("Stain Charges", value)
-                AddPricingHistory("Stain Charges", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "=", 77015, calculated_value, False)
+                AddPricingHistory("Stain Charges", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "=", 77015, calculated_value, False)
             End If
 
             'Staining Kit(s) - Staining Kit(s)
@@ -370,7 +370,7 @@ Partial Public Class GeneratedScript_Pricing
                 value = 570
                 calculated_value = value
                 pmc.SetPriceModValue("Staining Kit(s)", value)
-                AddPricingHistory("Staining Kit(s)", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "=", 71540, calculated_value, False)
+                AddPricingHistory("Staining Kit(s)", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "=", 71540, calculated_value, False)
             End If
 
             'Staining Kit(s) - Staining Kit(s)
@@ -384,7 +384,7 @@ Partial Public Class GeneratedScript_Pricing
                 calculated_value = value
                 value *= pmc.GetPriceModValue("Staining Kit(s)")
                 pmc.SetPriceModValue("Staining Kit(s)", value)
-                AddPricingHistory("Staining Kit(s)", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "x", 71541, calculated_value, False)
+                AddPricingHistory("Staining Kit(s)", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "x", 71541, calculated_value, False)
             End If
 
             'Staining Kit(s) - Staining Kit(s)
@@ -394,7 +394,7 @@ Partial Public Class GeneratedScript_Pricing
                 calculated_value = value
                 value *= pmc.GetPriceModValue("Staining Kit(s)")
                 pmc.SetPriceModValue("Staining Kit(s)", value)
-                AddPricingHistory("Staining Kit(s)", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "x", 71542, calculated_value, False)
+                AddPricingHistory("Staining Kit(s)", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "x", 71542, calculated_value, False)
             End If
 
             'Staining Kit(s) - Staining Kit(s)
@@ -404,7 +404,7 @@ Partial Public Class GeneratedScript_Pricing
                 calculated_value = value
                 value *= pmc.GetPriceModValue("Staining Kit(s)")
                 pmc.SetPriceModValue("Staining Kit(s)", value)
-                AddPricingHistory("Staining Kit(s)", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "x", 71543, calculated_value, False)
+                AddPricingHistory("Staining Kit(s)", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "x", 71543, calculated_value, False)
             End If
 
             'Staining Kit(s) - Staining Kit(s)
@@ -414,7 +414,7 @@ Partial Public Class GeneratedScript_Pricing
                 calculated_value = value
                 value *= pmc.GetPriceModValue("Staining Kit(s)")
                 pmc.SetPriceModValue("Staining Kit(s)", value)
-                AddPricingHistory("Staining Kit(s)", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "x", 71544, calculated_value, False)
+                AddPricingHistory("Staining Kit(s)", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "x", 71544, calculated_value, False)
             End If
 
             'Staining Kit(s) - Staining Kit(s)
@@ -424,7 +424,7 @@ Partial Public Class GeneratedScript_Pricing
                 calculated_value = value
                 value *= pmc.GetPriceModValue("Staining Kit(s)")
                 pmc.SetPriceModValue("Staining Kit(s)", value)
-                AddPricingHistory("Staining Kit(s)", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "x", 71545, calculated_value, False)
+                AddPricingHistory("Staining Kit(s)", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "x", 71545, calculated_value, False)
             End If
         Next
 
@@ -532,7 +532,7 @@ Partial Public Class GeneratedScript_Pricing
                 value = 0
                 calculated_value = value
                 pmc.SetPriceModValue("Hinge Price", value)
-                AddPricingHistory("Hinge Price", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "=", 74593, calculated_value, False)
+                AddPricingHistory("Hinge Price", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "=", 74593, calculated_value, False)
             End If
 
             'Security Plate Price - Security Plate Price
@@ -542,7 +542,7 @@ Partial Public Class GeneratedScript_Pricing
                 value = 0
                 calculated_value = value
                 pmc.SetPriceModValue("Security Plate Price", value)
-                AddPricingHistory("Security Plate Price", value, windowIndex, -1, SubUnitTypes.NotSet, -1, "=", 74594, calculated_value, False)
+                AddPricingHistory("Security Plate Price", value, windowIndex, -1, SubUnitTypes.NotSpecified, -1, "=", 74594, calculated_value, False)
             End If
         Next
 

@@ -23,7 +23,7 @@ Partial Public Class GeneratedScript_Pricing
             ' The argument after "+" is the history rule number and differs from the number in
             ' the method name. Keep it in step with the price book rule, not with the method
             ' name.
-            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSet, -1, "+", 80822, dSillTypePrice_Orig, False)
+            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSpecified, -1, "+", 80822, dSillTypePrice_Orig, False)
         End If
     End Sub
     ''' <summary>
@@ -54,7 +54,7 @@ Partial Public Class GeneratedScript_Pricing
             ' sums keep only about seven significant digits.
             dSillTypePrice = dSillTypePrice + m_CommonPriceMods.GetPriceModValue("Sill Type Price")
             Call m_CommonPriceMods.SetPriceModValue("Sill Type Price", dSillTypePrice)
-            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSet, -1, "+", 80830, dSillTypePrice_Orig, False)
+            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSpecified, -1, "+", 80830, dSillTypePrice_Orig, False)
         End If
     End Sub
     ''' <summary>
@@ -95,7 +95,7 @@ Partial Public Class GeneratedScript_Pricing
             dSillTypePrice_Orig = dSillTypePrice
             dSillTypePrice = dSillTypePrice + m_CommonPriceMods.GetPriceModValue("Sill Type Price")
             Call m_CommonPriceMods.SetPriceModValue("Sill Type Price", dSillTypePrice)
-            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSet, -1, "+", 80832, dSillTypePrice_Orig, False)
+            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSpecified, -1, "+", 80832, dSillTypePrice_Orig, False)
         End If
     End Sub
     ''' <summary>
@@ -118,7 +118,7 @@ Partial Public Class GeneratedScript_Pricing
             dSillTypePrice_Orig = dSillTypePrice
             dSillTypePrice = dSillTypePrice + m_CommonPriceMods.GetPriceModValue("Sill Type Price")
             Call m_CommonPriceMods.SetPriceModValue("Sill Type Price", dSillTypePrice)
-            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSet, -1, "+", 80835, dSillTypePrice_Orig, False)
+            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSpecified, -1, "+", 80835, dSillTypePrice_Orig, False)
         End If
     End Sub
     ''' <summary>
@@ -153,7 +153,7 @@ Partial Public Class GeneratedScript_Pricing
             dSillTypePrice_Orig = dSillTypePrice
             dSillTypePrice = dSillTypePrice + m_CommonPriceMods.GetPriceModValue("Sill Type Price")
             Call m_CommonPriceMods.SetPriceModValue("Sill Type Price", dSillTypePrice)
-            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSet, -1, "+", 80837, dSillTypePrice_Orig, False)
+            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSpecified, -1, "+", 80837, dSillTypePrice_Orig, False)
         End If
         ' This list has no visibility check, so a stored answer from a hidden question is
         ' still priced here.
@@ -174,7 +174,7 @@ Partial Public Class GeneratedScript_Pricing
             dSillTypePrice_Orig = dSillTypePrice
             dSillTypePrice = dSillTypePrice + m_CommonPriceMods.GetPriceModValue("Sill Type Price")
             Call m_CommonPriceMods.SetPriceModValue("Sill Type Price", dSillTypePrice)
-            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSet, -1, "+", 80840, dSillTypePrice_Orig, False)
+            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSpecified, -1, "+", 80840, dSillTypePrice_Orig, False)
         End If
     End Sub
     ''' <summary>
@@ -207,7 +207,7 @@ Partial Public Class GeneratedScript_Pricing
             dSillTypePrice_Orig = dSillTypePrice
             dSillTypePrice = dSillTypePrice + m_CommonPriceMods.GetPriceModValue("Sill Type Price")
             Call m_CommonPriceMods.SetPriceModValue("Sill Type Price", dSillTypePrice)
-            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSet, -1, "+", 80841, dSillTypePrice_Orig, False)
+            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSpecified, -1, "+", 80841, dSillTypePrice_Orig, False)
         End If
         If winProps.QV96_Frame_SillDepthAnswer = "7 1/16"" (w/ 2 1/2"" Extended Sill)" OrElse _
                 winProps.QV96_Frame_SillDepthAnswer = "8 9/16"" (w/ 4"" Extended Sill)" OrElse _
@@ -225,7 +225,7 @@ Partial Public Class GeneratedScript_Pricing
             dSillTypePrice_Orig = dSillTypePrice
             dSillTypePrice = dSillTypePrice + m_CommonPriceMods.GetPriceModValue("Sill Type Price")
             Call m_CommonPriceMods.SetPriceModValue("Sill Type Price", dSillTypePrice)
-            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSet, -1, "+", 80843, dSillTypePrice_Orig, False)
+            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSpecified, -1, "+", 80843, dSillTypePrice_Orig, False)
         End If
     End Sub
     ''' <summary>
@@ -252,7 +252,7 @@ Partial Public Class GeneratedScript_Pricing
             ' "=" replaces the running total. Any amount added before this rule is dropped
             ' from the sill type price. "+" rules that run later still add onto this value.
             Call m_CommonPriceMods.SetPriceModValue("Sill Type Price", dSillTypePrice)
-            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSet, -1, "=", 71189, dSillTypePrice_Orig, False)
+            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 71189, dSillTypePrice_Orig, False)
         End If
     End Sub
     ''' <summary>
@@ -287,7 +287,7 @@ Partial Public Class GeneratedScript_Pricing
             ' This overwrites, like the granite rule, so earlier "+" amounts for this window
             ' are discarded.
             Call m_CommonPriceMods.SetPriceModValue("Sill Type Price", dSillTypePrice)
-            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSet, -1, "=", 71190, dSillTypePrice_Orig, False)
+            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 71190, dSillTypePrice_Orig, False)
         End If
         ' The depth sets of the two branches do not overlap, so only one commercial amount can
         ' be set per window.
@@ -303,7 +303,7 @@ Partial Public Class GeneratedScript_Pricing
             dSillTypePrice = Me.DataAccess.LookupPricingAttr(sSystemTypePrice, "0", sProductID, sPConfig, m_iPriceBookID) 'Lookup the price from the PriceRef/PriceAttr tables
             dSillTypePrice_Orig = dSillTypePrice
             Call m_CommonPriceMods.SetPriceModValue("Sill Type Price", dSillTypePrice)
-            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSet, -1, "=", 72307, dSillTypePrice_Orig, False)
+            Call AddPricingHistory("Sill Type Price", dSillTypePrice, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 72307, dSillTypePrice_Orig, False)
         End If
     End Sub
 End Class

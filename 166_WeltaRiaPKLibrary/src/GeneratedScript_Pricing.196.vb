@@ -176,7 +176,7 @@ Partial Public Class GeneratedScript_Pricing
 					winPMC.SetPriceModValue("Lite Price", Modifier3)
 					' Logs the assignment under rule 74780 with the "=" operator and no
 					' sub-unit, so the history shows which rule set the price.
-					AddPricingHistory("Lite Price", Modifier3, iUnit,  -1, SubUnitTypes.None, -1, "=", 74780, Label3, False)
+					AddPricingHistory("Lite Price", Modifier3, iUnit,  -1, SubUnitTypes.NotSpecified, -1, "=", 74780, Label3, False)
 				End If
 			End If
 		End If
@@ -209,7 +209,7 @@ Partial Public Class GeneratedScript_Pricing
 					winPMC.SetPriceModValue("Lite Price", Modifier4)
 					' Logged as rule 74781, which tells it apart from the door panel
 					' assignment in the history.
-					AddPricingHistory("Lite Price", Modifier4, iUnit,  -1, SubUnitTypes.None, -1, "=", 74781, Label4, False)
+					AddPricingHistory("Lite Price", Modifier4, iUnit,  -1, SubUnitTypes.NotSpecified, -1, "=", 74781, Label4, False)
 				End If
 			End If
 		End If

@@ -35,49 +35,49 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Cut Out No Glass", fPriceModValue)
             ' The name passed here must match the one used in GetPriceModValue and
             ' SetPriceModValue, or the log entry will not line up with the stored amount.
-            AddPricingHistory("Cut Out No Glass", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74755, fOldValue, False)
+            AddPricingHistory("Cut Out No Glass", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74755, fOldValue, False)
             'Glass Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 5
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Glass Moulding")
             winPMC.SetPriceModValue("Glass Moulding", fPriceModValue)
-            AddPricingHistory("Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74786, fOldValue, False)
+            AddPricingHistory("Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74786, fOldValue, False)
             'Contour Glass Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 5
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Contour Glass Moulding")
             winPMC.SetPriceModValue("Contour Glass Moulding", fPriceModValue)
-            AddPricingHistory("Contour Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74800, fOldValue, False)
+            AddPricingHistory("Contour Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74800, fOldValue, False)
             'Contemporary Glass Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 5
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Contemporary Glass Moulding")
             winPMC.SetPriceModValue("Contemporary Glass Moulding", fPriceModValue)
-            AddPricingHistory("Contemporary Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 76729, fOldValue, False)
+            AddPricingHistory("Contemporary Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 76729, fOldValue, False)
             'Contemporary Aluminum Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 5
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Contemporary Aluminum Moulding")
             winPMC.SetPriceModValue("Contemporary Aluminum Moulding", fPriceModValue)
-            AddPricingHistory("Contemporary Aluminum Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 87024, fOldValue, False)
+            AddPricingHistory("Contemporary Aluminum Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 87024, fOldValue, False)
             'Aluminum Glass Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 5
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Aluminum Glass Moulding")
             winPMC.SetPriceModValue("Aluminum Glass Moulding", fPriceModValue)
-            AddPricingHistory("Aluminum Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74793, fOldValue, False)
+            AddPricingHistory("Aluminum Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74793, fOldValue, False)
             'Lite Price
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 5
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Lite Price")
             winPMC.SetPriceModValue("Lite Price", fPriceModValue)
-            AddPricingHistory("Lite Price", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74766, fOldValue, False)
+            AddPricingHistory("Lite Price", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74766, fOldValue, False)
         End If
     End Sub
 
@@ -100,49 +100,49 @@ Partial Public Class GeneratedScript_Pricing
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Cut Out No Glass")
             winPMC.SetPriceModValue("Cut Out No Glass", fPriceModValue)
-            AddPricingHistory("Cut Out No Glass", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 71488, fOldValue, False)
+            AddPricingHistory("Cut Out No Glass", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 71488, fOldValue, False)
             'Glass Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 2
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Glass Moulding")
             winPMC.SetPriceModValue("Glass Moulding", fPriceModValue)
-            AddPricingHistory("Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74787, fOldValue, False)
+            AddPricingHistory("Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74787, fOldValue, False)
             'Contour Glass Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 2
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Contour Glass Moulding")
             winPMC.SetPriceModValue("Contour Glass Moulding", fPriceModValue)
-            AddPricingHistory("Contour Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74801, fOldValue, False)
+            AddPricingHistory("Contour Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74801, fOldValue, False)
             'Contemporary Glass Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 2
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Contemporary Glass Moulding")
             winPMC.SetPriceModValue("Contemporary Glass Moulding", fPriceModValue)
-            AddPricingHistory("Contemporary Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 76730, fOldValue, False)
+            AddPricingHistory("Contemporary Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 76730, fOldValue, False)
             'Contemporary Aluminum Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 2
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Contemporary Aluminum Moulding")
             winPMC.SetPriceModValue("Contemporary Aluminum Moulding", fPriceModValue)
-            AddPricingHistory("Contemporary Aluminum Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 87022, fOldValue, False)
+            AddPricingHistory("Contemporary Aluminum Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 87022, fOldValue, False)
             'Aluminum Glass Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 2
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Aluminum Glass Moulding")
             winPMC.SetPriceModValue("Aluminum Glass Moulding", fPriceModValue)
-            AddPricingHistory("Aluminum Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74794, fOldValue, False)
+            AddPricingHistory("Aluminum Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74794, fOldValue, False)
             'Lite Price
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 2
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Lite Price")
             winPMC.SetPriceModValue("Lite Price", fPriceModValue)
-            AddPricingHistory("Lite Price", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74767, fOldValue, False)
+            AddPricingHistory("Lite Price", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74767, fOldValue, False)
         End If
     End Sub
 
@@ -165,49 +165,49 @@ Partial Public Class GeneratedScript_Pricing
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Cut Out No Glass")
             winPMC.SetPriceModValue("Cut Out No Glass", fPriceModValue)
-            AddPricingHistory("Cut Out No Glass", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 71489, fOldValue, False)
+            AddPricingHistory("Cut Out No Glass", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 71489, fOldValue, False)
             'Glass Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 3
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Glass Moulding")
             winPMC.SetPriceModValue("Glass Moulding", fPriceModValue)
-            AddPricingHistory("Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74788, fOldValue, False)
+            AddPricingHistory("Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74788, fOldValue, False)
             'Contour Glass Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 3
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Contour Glass Moulding")
             winPMC.SetPriceModValue("Contour Glass Moulding", fPriceModValue)
-            AddPricingHistory("Contour Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74802, fOldValue, False)
+            AddPricingHistory("Contour Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74802, fOldValue, False)
             'Contemporary Glass Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 3
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Contemporary Glass Moulding")
             winPMC.SetPriceModValue("Contemporary Glass Moulding", fPriceModValue)
-            AddPricingHistory("Contemporary Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 76731, fOldValue, False)
+            AddPricingHistory("Contemporary Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 76731, fOldValue, False)
             'Contemporary Aluminum Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 3
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Contemporary Aluminum Moulding")
             winPMC.SetPriceModValue("Contemporary Aluminum Moulding", fPriceModValue)
-            AddPricingHistory("Contemporary Aluminum Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 87025, fOldValue, False)
+            AddPricingHistory("Contemporary Aluminum Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 87025, fOldValue, False)
             'Aluminum Glass Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 3
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Aluminum Glass Moulding")
             winPMC.SetPriceModValue("Aluminum Glass Moulding", fPriceModValue)
-            AddPricingHistory("Aluminum Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74795, fOldValue, False)
+            AddPricingHistory("Aluminum Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74795, fOldValue, False)
             'Lite Price
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 3
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Lite Price")
             winPMC.SetPriceModValue("Lite Price", fPriceModValue)
-            AddPricingHistory("Lite Price", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74768, fOldValue, False)
+            AddPricingHistory("Lite Price", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74768, fOldValue, False)
         End If
     End Sub
 
@@ -235,7 +235,7 @@ Partial Public Class GeneratedScript_Pricing
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Cut Out No Glass")
             winPMC.SetPriceModValue("Cut Out No Glass", fPriceModValue)
-            AddPricingHistory("Cut Out No Glass", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 71490, fOldValue, False)
+            AddPricingHistory("Cut Out No Glass", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 71490, fOldValue, False)
         End If
         ' The condition is always true, so these six mods apply to every product type.
         If True Then
@@ -245,35 +245,35 @@ Partial Public Class GeneratedScript_Pricing
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Glass Moulding")
             winPMC.SetPriceModValue("Glass Moulding", fPriceModValue)
-            AddPricingHistory("Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74789, fOldValue, False)
+            AddPricingHistory("Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74789, fOldValue, False)
             'Contour Glass Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 4
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Contour Glass Moulding")
             winPMC.SetPriceModValue("Contour Glass Moulding", fPriceModValue)
-            AddPricingHistory("Contour Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74803, fOldValue, False)
+            AddPricingHistory("Contour Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74803, fOldValue, False)
             'Contemporary Aluminum Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 4
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Contemporary Aluminum Moulding")
             winPMC.SetPriceModValue("Contemporary Aluminum Moulding", fPriceModValue)
-            AddPricingHistory("Contemporary Aluminum Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 87026, fOldValue, False)
+            AddPricingHistory("Contemporary Aluminum Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 87026, fOldValue, False)
             'Contemporary Glass Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 4
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Contemporary Glass Moulding")
             winPMC.SetPriceModValue("Contemporary Glass Moulding", fPriceModValue)
-            AddPricingHistory("Contemporary Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 76732, fOldValue, False)
+            AddPricingHistory("Contemporary Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 76732, fOldValue, False)
             'Aluminum Glass Moulding
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 4
             fOldValue = fPriceModValue
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Aluminum Glass Moulding")
             winPMC.SetPriceModValue("Aluminum Glass Moulding", fPriceModValue)
-            AddPricingHistory("Aluminum Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74796, fOldValue, False)
+            AddPricingHistory("Aluminum Glass Moulding", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74796, fOldValue, False)
             'Lite Price
             fPriceModValue = 0
             fPriceModValue = fPriceModValue + 4
@@ -281,7 +281,7 @@ Partial Public Class GeneratedScript_Pricing
             fPriceModValue = fPriceModValue * winPMC.GetPriceModValue("Lite Price")
             ' As in the other blocks, this overwrites the rate with the amount.
             winPMC.SetPriceModValue("Lite Price", fPriceModValue)
-            AddPricingHistory("Lite Price", fPriceModValue, iUnit, -1, SubUnitTypes.none, -1, "x", 74769, fOldValue, False)
+            AddPricingHistory("Lite Price", fPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74769, fOldValue, False)
         End If
     End Sub
 

@@ -35,49 +35,49 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Prestige Moulding", tempValue)         'GenerateMethodBody
             ' The "x" marks a multiply entry. tempValue passes the resulting amount, and tempmult
             ' passes the factor 4 that produced it.
-            AddPricingHistory("Prestige Moulding", tempValue, iUnit, -1, SubUnitTypes.None, -1, "x", 74814, tempmult, False)    'GenerateMethodBody
+            AddPricingHistory("Prestige Moulding", tempValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 74814, tempmult, False)    'GenerateMethodBody
                                                                             'GenerateMethodBody
             tempValue = 0                                                   'GenerateMethodBody
             tempValue = tempValue + 4                                       'GenerateMethodBody
             tempmult = tempValue                                            'GenerateMethodBody
             tempValue = tempValue * winPMC.GetPriceModValue("Dynastie Moulding")    'GenerateMethodBody
             winPMC.SetPriceModValue("Dynastie Moulding", tempValue)         'GenerateMethodBody
-            AddPricingHistory("Dynastie Moulding", tempValue, iUnit, -1, SubUnitTypes.None, -1, "x", 71514, tempmult, False)    'GenerateMethodBody
+            AddPricingHistory("Dynastie Moulding", tempValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 71514, tempmult, False)    'GenerateMethodBody
                                                                             'GenerateMethodBody
             tempValue = 0                                                   'GenerateMethodBody
             tempValue = tempValue + 4                                       'GenerateMethodBody
             tempmult = tempValue                                            'GenerateMethodBody
             tempValue = tempValue * winPMC.GetPriceModValue("Paint - Prestige Moulding")    'GenerateMethodBody
             winPMC.SetPriceModValue("Paint - Prestige Moulding", tempValue)    'GenerateMethodBody
-            AddPricingHistory("Paint - Prestige Moulding", tempValue, iUnit, -1, SubUnitTypes.None, -1, "x", 73286, tempmult, False)    'GenerateMethodBody
+            AddPricingHistory("Paint - Prestige Moulding", tempValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 73286, tempmult, False)    'GenerateMethodBody
                                                                             'GenerateMethodBody
             tempValue = 0                                                   'GenerateMethodBody
             tempValue = tempValue + 4                                       'GenerateMethodBody
             tempmult = tempValue                                            'GenerateMethodBody
             tempValue = tempValue * winPMC.GetPriceModValue("Decorative Shelf")    'GenerateMethodBody
             winPMC.SetPriceModValue("Decorative Shelf", tempValue)          'GenerateMethodBody
-            AddPricingHistory("Decorative Shelf", tempValue, iUnit, -1, SubUnitTypes.None, -1, "x", 71201, tempmult, False)    'GenerateMethodBody
+            AddPricingHistory("Decorative Shelf", tempValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 71201, tempmult, False)    'GenerateMethodBody
                                                                             'GenerateMethodBody
             tempValue = 0                                                   'GenerateMethodBody
             tempValue = tempValue + 4                                       'GenerateMethodBody
             tempmult = tempValue                                            'GenerateMethodBody
             tempValue = tempValue * winPMC.GetPriceModValue("Noble Panel")    'GenerateMethodBody
             winPMC.SetPriceModValue("Noble Panel", tempValue)               'GenerateMethodBody
-            AddPricingHistory("Noble Panel", tempValue, iUnit, -1, SubUnitTypes.None, -1, "x", 71165, tempmult, False)    'GenerateMethodBody
+            AddPricingHistory("Noble Panel", tempValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 71165, tempmult, False)    'GenerateMethodBody
                                                                             'GenerateMethodBody
             tempValue = 0                                                   'GenerateMethodBody
             tempValue = tempValue + 4                                       'GenerateMethodBody
             tempmult = tempValue                                            'GenerateMethodBody
             tempValue = tempValue * winPMC.GetPriceModValue("Panel Size Upcharge")    'GenerateMethodBody
             winPMC.SetPriceModValue("Panel Size Upcharge", tempValue)       'GenerateMethodBody
-            AddPricingHistory("Panel Size Upcharge", tempValue, iUnit, -1, SubUnitTypes.None, -1, "x", 71480, tempmult, False)    'GenerateMethodBody
+            AddPricingHistory("Panel Size Upcharge", tempValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 71480, tempmult, False)    'GenerateMethodBody
                                                                             'GenerateMethodBody
             tempValue = 0                                                   'GenerateMethodBody
             tempValue = tempValue + 4                                       'GenerateMethodBody
             tempmult = tempValue                                            'GenerateMethodBody
             tempValue = tempValue * winPMC.GetPriceModValue("Anti-Warp Reinforcing")    'GenerateMethodBody
             winPMC.SetPriceModValue("Anti-Warp Reinforcing", tempValue)     'GenerateMethodBody
-            AddPricingHistory("Anti-Warp Reinforcing", tempValue, iUnit, -1, SubUnitTypes.None, -1, "x", 71104, tempmult, False)    'GenerateMethodBody
+            AddPricingHistory("Anti-Warp Reinforcing", tempValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 71104, tempmult, False)    'GenerateMethodBody
                                                                             'GenerateMethodBody
         End If                                                              'GenerateMethodBody
     End Sub
@@ -102,7 +102,7 @@ Partial Public Class GeneratedScript_Pricing
                 winPMC.SetPriceModValue("Modular Sidelite", tempValue)      'GenerateMethodBody
                 ' The "=" marks an absolute set. tempmult equals the amount itself, 399, not a
                 ' factor.
-                AddPricingHistory("Modular Sidelite", tempValue, iUnit, -1, SubUnitTypes.None, -1, "=", 71266, tempmult, False)    'GenerateMethodBody
+                AddPricingHistory("Modular Sidelite", tempValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 71266, tempmult, False)    'GenerateMethodBody
                                                                             'GenerateMethodBody
             End If                                                          'GenerateMethodBody
                                                                             'GenerateMethodBody
@@ -118,7 +118,7 @@ Partial Public Class GeneratedScript_Pricing
                 ' This uses the same mod name as the Assembled block, so a Loose Sidelite answer
                 ' stores 182 in place of any earlier value.
                 winPMC.SetPriceModValue("Modular Sidelite", tempValue)      'GenerateMethodBody
-                AddPricingHistory("Modular Sidelite", tempValue, iUnit, -1, SubUnitTypes.None, -1, "=", 71267, tempmult, False)    'GenerateMethodBody
+                AddPricingHistory("Modular Sidelite", tempValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 71267, tempmult, False)    'GenerateMethodBody
                                                                             'GenerateMethodBody
             End If                                                          'GenerateMethodBody
                                                                             'GenerateMethodBody
@@ -140,7 +140,7 @@ Partial Public Class GeneratedScript_Pricing
             ' This replaces Custom Template outright with 608. Running the rule again does not add
             ' a second charge.
             winPMC.SetPriceModValue("Custom Template", tempValue)           'GenerateMethodBody
-            AddPricingHistory("Custom Template", tempValue, iUnit, -1, SubUnitTypes.None, -1, "=", 74689, tempmult, False)    'GenerateMethodBody
+            AddPricingHistory("Custom Template", tempValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 74689, tempmult, False)    'GenerateMethodBody
                                                                             'GenerateMethodBody
         End If                                                              'GenerateMethodBody
                                                                             'GenerateMethodBody
@@ -163,7 +163,7 @@ Partial Public Class GeneratedScript_Pricing
                 ' without that multiplier. If this block ran before the R70995 call, the
                 ' multiplier would scale it.
                 winPMC.SetPriceModValue("Base Price", tempValue)            'GenerateMethodBody
-                AddPricingHistory("Base Price", tempValue, iUnit, -1, SubUnitTypes.None, -1, "=", 76993, tempmult, False)    'GenerateMethodBody
+                AddPricingHistory("Base Price", tempValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 76993, tempmult, False)    'GenerateMethodBody
                                                                             'GenerateMethodBody
             End If                                                          'GenerateMethodBody
                                                                             'GenerateMethodBody
@@ -227,7 +227,7 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Base Price", tempValue)                'GenerateMethodBody
             ' The entry is logged as "x" with the multiplier as its factor. The amount logged is
             ' the rounded Base Price that was just stored.
-            AddPricingHistory("Base Price", tempValue, iUnit, -1, SubUnitTypes.None, -1, "x", 84688, tempmult, False)    'GenerateMethodBody
+            AddPricingHistory("Base Price", tempValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 84688, tempmult, False)    'GenerateMethodBody
                                                                             'GenerateMethodBody
         End If                                                              'GenerateMethodBody
     End Sub

@@ -54,7 +54,7 @@ Partial Public Class GeneratedScript_Pricing
       winPMC.SetPriceModValue("Lite Price", dblDimVal)
 
       ' Call AddPricingHistory to log the calculations that are performed above.
-      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.UNKNOWN, -1, "=", 71442, CSng(dOrigDimVal), False)
+      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 71442, CSng(dOrigDimVal), False)
 
     End If
 
@@ -82,7 +82,7 @@ Partial Public Class GeneratedScript_Pricing
       winPMC.SetPriceModValue("Lite Price", dblDimVal)
 
       ' Call AddPricingHistory to log the calculations that are performed above.
-      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.UNKNOWN, -1, "=", 71450, CSng(dOrigDimVal), False)
+      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 71450, CSng(dOrigDimVal), False)
 
     End If
 
@@ -108,7 +108,7 @@ Partial Public Class GeneratedScript_Pricing
       winPMC.SetPriceModValue("Lite Price", dblDimVal)
 
       ' Call AddPricingHistory to log the calculations that are performed above.
-      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.UNKNOWN, -1, "=", 71454, CSng(dOrigDimVal), False)
+      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 71454, CSng(dOrigDimVal), False)
 
     End If
 
@@ -134,7 +134,7 @@ Partial Public Class GeneratedScript_Pricing
       winPMC.SetPriceModValue("Lite Price", dblDimVal)
 
       ' Call AddPricingHistory to log the calculations that are performed above.
-      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.UNKNOWN, -1, "=", 71446, CSng(dOrigDimVal), False)
+      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 71446, CSng(dOrigDimVal), False)
 
     End If
 
@@ -164,7 +164,7 @@ Partial Public Class GeneratedScript_Pricing
       winPMC.SetPriceModValue("Lite Price", dblDimVal)
 
       ' Call AddPricingHistory to log the calculations that are performed above.
-      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.UNKNOWN, -1, "=", 71462, CSng(dOrigDimVal), False)
+      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 71462, CSng(dOrigDimVal), False)
 
     End If
 
@@ -222,7 +222,7 @@ Partial Public Class GeneratedScript_Pricing
       winPMC.SetPriceModValue("Lite Price", dblDimVal)
 
       ' Call AddPricingHistory to log the calculations that are performed above.
-      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.UNKNOWN, -1, "+", 74663, CSng(dOrigDimVal), False)
+      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "+", 74663, CSng(dOrigDimVal), False)
 
     End If
 
@@ -249,7 +249,7 @@ Partial Public Class GeneratedScript_Pricing
       winPMC.SetPriceModValue("Lite Price", dblDimVal)
 
       ' Call AddPricingHistory to log the calculations that are performed above.
-      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.UNKNOWN, -1, "+", 74666, CSng(dOrigDimVal), False)
+      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "+", 74666, CSng(dOrigDimVal), False)
 
     End If
 
@@ -295,7 +295,7 @@ Partial Public Class GeneratedScript_Pricing
       winPMC.SetPriceModValue("Lite Price", dblDimVal)
 
       ' Call AddPricingHistory to log the calculations that are performed above.
-      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.UNKNOWN, -1, "=", 71444, CSng(dOrigDimVal), False)
+      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 71444, CSng(dOrigDimVal), False)
 
     End If
 
@@ -321,7 +321,7 @@ Partial Public Class GeneratedScript_Pricing
       winPMC.SetPriceModValue("Lite Price", dblDimVal)
 
       ' Call AddPricingHistory to log the calculations that are performed above.
-      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.UNKNOWN, -1, "=", 71448, CSng(dOrigDimVal), False)
+      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 71448, CSng(dOrigDimVal), False)
 
     End If
 
@@ -347,7 +347,7 @@ Partial Public Class GeneratedScript_Pricing
       winPMC.SetPriceModValue("Lite Price", dblDimVal)
 
       ' Call AddPricingHistory to log the calculations that are performed above.
-      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.UNKNOWN, -1, "=", 71452, CSng(dOrigDimVal), False)
+      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 71452, CSng(dOrigDimVal), False)
 
     End If
 
@@ -373,7 +373,7 @@ Partial Public Class GeneratedScript_Pricing
       winPMC.SetPriceModValue("Lite Price", dblDimVal)
 
       ' Call AddPricingHistory to log the calculations that are performed above.
-      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.UNKNOWN, -1, "=", 71456, CSng(dOrigDimVal), False)
+      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 71456, CSng(dOrigDimVal), False)
 
     End If
 
@@ -403,7 +403,7 @@ Partial Public Class GeneratedScript_Pricing
       winPMC.SetPriceModValue("Lite Price", dblDimVal)
 
       ' Call AddPricingHistory to log the calculations that are performed above.
-      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.UNKNOWN, -1, "=", 71464, CSng(dOrigDimVal), False)
+      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 71464, CSng(dOrigDimVal), False)
 
     End If
 
@@ -459,7 +459,7 @@ Partial Public Class GeneratedScript_Pricing
       winPMC.SetPriceModValue("Lite Price", dblDimVal)
 
       ' Call AddPricingHistory to log the calculations that are performed above.
-      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.UNKNOWN, -1, "+", 74667, CSng(dOrigDimVal), False)
+      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "+", 74667, CSng(dOrigDimVal), False)
 
     End If
 
@@ -487,7 +487,7 @@ Partial Public Class GeneratedScript_Pricing
       winPMC.SetPriceModValue("Lite Price", dblDimVal)
 
       ' Call AddPricingHistory to log the calculations that are performed above.
-      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.UNKNOWN, -1, "+", 74669, CSng(dOrigDimVal), False)
+      AddPricingHistory("Lite Price", dblDimVal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "+", 74669, CSng(dOrigDimVal), False)
 
     End If
 

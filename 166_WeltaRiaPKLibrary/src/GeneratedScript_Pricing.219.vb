@@ -29,21 +29,21 @@ Partial Public Class GeneratedScript_Pricing
             ' Charge first would leave nothing to move. For example, a Paint Charge of 40 books 80
             ' as Woodgrain Staining Charges and then leaves Paint Charge at 0.
             m_CommonPriceMods.SetPriceModValue("Woodgrain Staining Charges", PriceMod)
-            AddPricingHistory("Woodgrain Staining Charges", PriceMod, -1, -1, SubUnitTypes.None, -1, "=", 72898, ps, False)
+            AddPricingHistory("Woodgrain Staining Charges", PriceMod, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 72898, ps, False)
 
             ' Every set is paired with a history entry carrying the same value, so the trail shows
             ' the paint charge ending at 0 rather than only the staining charge rising.
             PriceMod = 0
             ps = PriceMod
             m_CommonPriceMods.SetPriceModValue("Paint Charge", PriceMod)
-            AddPricingHistory("Paint Charge", PriceMod, -1, -1, SubUnitTypes.None, -1, "=", 72900, ps, False)
+            AddPricingHistory("Paint Charge", PriceMod, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 72900, ps, False)
 
             ' Installation moulding paint is set to 0 here with no matching staining charge
             ' booked, so its value is dropped rather than moved.
             PriceMod = 0
             ps = PriceMod
             m_CommonPriceMods.SetPriceModValue("Paint - Installation Moulding", PriceMod)
-            AddPricingHistory("Paint - Installation Moulding", PriceMod, -1, -1, SubUnitTypes.None, -1, "=", 75975, ps, False)
+            AddPricingHistory("Paint - Installation Moulding", PriceMod, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 75975, ps, False)
         End If
 
         ' Interior capping moves for the whole-unit paint answer or the interior all-same answer.
@@ -59,12 +59,12 @@ Partial Public Class GeneratedScript_Pricing
             ' As with the first block, the interior capping staining charge is booked from the
             ' doubled value before the paint entry is cleared.
             m_CommonPriceMods.SetPriceModValue("Woodgrain Staining - Interior Capping", PriceMod)
-            AddPricingHistory("Woodgrain Staining - Interior Capping", PriceMod, -1, -1, SubUnitTypes.None, -1, "=", 72890, ps, False)
+            AddPricingHistory("Woodgrain Staining - Interior Capping", PriceMod, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 72890, ps, False)
 
             PriceMod = 0
             ps = PriceMod
             m_CommonPriceMods.SetPriceModValue("Paint - Interior Capping", PriceMod)
-            AddPricingHistory("Paint - Interior Capping", PriceMod, -1, -1, SubUnitTypes.None, -1, "=", 72891, ps, False)
+            AddPricingHistory("Paint - Interior Capping", PriceMod, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 72891, ps, False)
         End If
 
         ' Exterior capping mirrors the interior capping rule on the exterior side. When exterior
@@ -79,12 +79,12 @@ Partial Public Class GeneratedScript_Pricing
             ' Booked before the exterior capping paint entry is cleared, for the same reason as
             ' the staining charge above.
             m_CommonPriceMods.SetPriceModValue("Woodgrain Staining - Exterior Capping", PriceMod)
-            AddPricingHistory("Woodgrain Staining - Exterior Capping", PriceMod, -1, -1, SubUnitTypes.None, -1, "=", 72884, ps, False)
+            AddPricingHistory("Woodgrain Staining - Exterior Capping", PriceMod, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 72884, ps, False)
 
             PriceMod = 0
             ps = PriceMod
             m_CommonPriceMods.SetPriceModValue("Paint - Exterior Capping", PriceMod)
-            AddPricingHistory("Paint - Exterior Capping", PriceMod, -1, -1, SubUnitTypes.None, -1, "=", 72885, ps, False)
+            AddPricingHistory("Paint - Exterior Capping", PriceMod, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 72885, ps, False)
         End If
 
         ' When exterior parts differ, the screen colour decides. Interior answers never move the
@@ -102,12 +102,12 @@ Partial Public Class GeneratedScript_Pricing
             ' Booked before the spaced screen paint key is cleared, so the doubled value is not
             ' lost.
             m_CommonPriceMods.SetPriceModValue("Woodgrain Staining - Screen", PriceMod)
-            AddPricingHistory("Woodgrain Staining - Screen", PriceMod, -1, -1, SubUnitTypes.None, -1, "=", 72887, ps, False)
+            AddPricingHistory("Woodgrain Staining - Screen", PriceMod, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 72887, ps, False)
 
             PriceMod = 0
             ps = PriceMod
             m_CommonPriceMods.SetPriceModValue("Paint - Screen ", PriceMod)
-            AddPricingHistory("Paint - Screen ", PriceMod, -1, -1, SubUnitTypes.None, -1, "=", 72888, ps, False)
+            AddPricingHistory("Paint - Screen ", PriceMod, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 72888, ps, False)
         End If
 
         ' The slab, glass moulding and sweep charge follows both sides, and any one of the six
@@ -122,12 +122,12 @@ Partial Public Class GeneratedScript_Pricing
             '****************Modified for issue 72881 ends here********************
             ps = PriceMod
             m_CommonPriceMods.SetPriceModValue("Woodgrain Staining - Slab, Glass Moulding, Sweep", PriceMod)
-            AddPricingHistory("Woodgrain Staining - Slab, Glass Moulding, Sweep", PriceMod, -1, -1, SubUnitTypes.None, -1, "=", 72881, ps, False)
+            AddPricingHistory("Woodgrain Staining - Slab, Glass Moulding, Sweep", PriceMod, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 72881, ps, False)
 
             PriceMod = 0
             ps = PriceMod
             m_CommonPriceMods.SetPriceModValue("Paint - Slab, Glass Moulding and Sweep", PriceMod)
-            AddPricingHistory("Paint - Slab, Glass Moulding and Sweep", PriceMod, -1, -1, SubUnitTypes.None, -1, "=", 72882, ps, False)
+            AddPricingHistory("Paint - Slab, Glass Moulding and Sweep", PriceMod, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 72882, ps, False)
         End If
 
         ' Kick panel uses the same six-way rule as the slab block. When parts differ, the exterior
@@ -140,12 +140,12 @@ Partial Public Class GeneratedScript_Pricing
             '****************Modified for issue 72895 ends here********************
             ps = PriceMod
             m_CommonPriceMods.SetPriceModValue("Woodgrain Staining - Kick Panel", PriceMod)
-            AddPricingHistory("Woodgrain Staining - Kick Panel", PriceMod, -1, -1, SubUnitTypes.None, -1, "=", 72895, ps, False)
+            AddPricingHistory("Woodgrain Staining - Kick Panel", PriceMod, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 72895, ps, False)
 
             PriceMod = 0
             ps = PriceMod
             m_CommonPriceMods.SetPriceModValue("Paint - Kick Panel", PriceMod)
-            AddPricingHistory("Paint - Kick Panel", PriceMod, -1, -1, SubUnitTypes.None, -1, "=", 72896, ps, False)
+            AddPricingHistory("Paint - Kick Panel", PriceMod, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 72896, ps, False)
         End If
 
         ' Post uses the same six-way rule. When parts differ, the exterior and interior post
@@ -158,12 +158,12 @@ Partial Public Class GeneratedScript_Pricing
             '****************Modified for issue 72841 ends here********************
             ps = PriceMod
             m_CommonPriceMods.SetPriceModValue("Woodgrain Staining - Post", PriceMod)
-            AddPricingHistory("Woodgrain Staining - Post", PriceMod, -1, -1, SubUnitTypes.None, -1, "=", 72841, ps, False)
+            AddPricingHistory("Woodgrain Staining - Post", PriceMod, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 72841, ps, False)
 
             PriceMod = 0
             ps = PriceMod
             m_CommonPriceMods.SetPriceModValue("Paint - Post", PriceMod)
-            AddPricingHistory("Paint - Post", PriceMod, -1, -1, SubUnitTypes.None, -1, "=", 72879, ps, False)
+            AddPricingHistory("Paint - Post", PriceMod, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 72879, ps, False)
         End If
 
     End Sub

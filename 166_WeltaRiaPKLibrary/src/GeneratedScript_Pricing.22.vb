@@ -23,11 +23,11 @@ Partial Public Class GeneratedScript_Pricing
             ' fPrice first holds the unit width as the lookup key. The looked-up price then
             ' replaces it, and every lookup block below repeats this.
             fPrice = winPMC.ContainingUnit.Width
-            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Arch 4 9-16", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.Success, m_iPriceBookID)
+            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Arch 4 9-16", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.NoRound, m_iPriceBookID)
             ' The history row records the same value that goes into the price mod.
             fHistoryPrice = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.None, -1, "=", 11110, fHistoryPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 11110, fHistoryPrice, False)
         End If
 
         ' Any answered jamb width other than the standard one passes here, including "Other (Jamb
@@ -54,10 +54,10 @@ Partial Public Class GeneratedScript_Pricing
         End If
         If bMatch Then
             fPrice = winPMC.ContainingUnit.Width
-            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Arch 9 1-4", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.Success, m_iPriceBookID)
+            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Arch 9 1-4", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.NoRound, m_iPriceBookID)
             fHistoryPrice = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.None, -1, "=", 11116, fHistoryPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 11116, fHistoryPrice, False)
         End If
 
         ' These tests don't call IsVisible, so they go by the stored answers alone.
@@ -69,10 +69,10 @@ Partial Public Class GeneratedScript_Pricing
         bMatch = bMatch AndAlso winProps.QV27_Frame_CustomJambOverallWidthFloatValue <= 12.25F
         If bMatch Then
             fPrice = winPMC.ContainingUnit.Width
-            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Arch 12 1-4 ", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.Success, m_iPriceBookID)
+            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Arch 12 1-4 ", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.NoRound, m_iPriceBookID)
             fHistoryPrice = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.None, -1, "=", 11523, fHistoryPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 11523, fHistoryPrice, False)
         End If
 
         ' Transom Half Moon
@@ -82,10 +82,10 @@ Partial Public Class GeneratedScript_Pricing
         End If
         If bMatch Then
             fPrice = winPMC.ContainingUnit.Width
-            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon 4 9-16", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.Success, m_iPriceBookID)
+            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon 4 9-16", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.NoRound, m_iPriceBookID)
             fHistoryPrice = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.None, -1, "=", 17915, fHistoryPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 17915, fHistoryPrice, False)
         End If
 
         bMatch = winProps.iShape = WindowTypes.HalfMoon AndAlso winProps.QV17_Frame_JambWidthAnswer <> "Unanswered" AndAlso IsVisible(winProps.Q17_Frame_JambWidth)
@@ -105,10 +105,10 @@ Partial Public Class GeneratedScript_Pricing
         ' call SetPriceModValue again.
         If bMatch Then
             fPrice = winPMC.ContainingUnit.Width
-            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon 9 1-4", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.Success, m_iPriceBookID)
+            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon 9 1-4", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.NoRound, m_iPriceBookID)
             fHistoryPrice = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.None, -1, "=", 17922, fHistoryPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 17922, fHistoryPrice, False)
         End If
 
         ' Like the Arch block, this skips the visibility checks and needs both the "Other" jamb
@@ -119,10 +119,10 @@ Partial Public Class GeneratedScript_Pricing
         bMatch = bMatch AndAlso winProps.QV27_Frame_CustomJambOverallWidthFloatValue <= 12.25F
         If bMatch Then
             fPrice = winPMC.ContainingUnit.Width
-            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon 12 1-4", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.Success, m_iPriceBookID)
+            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Half Moon 12 1-4", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.NoRound, m_iPriceBookID)
             fHistoryPrice = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.None, -1, "=", 17926, fHistoryPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 17926, fHistoryPrice, False)
         End If
 
         ' Transom Extended Arch
@@ -132,10 +132,10 @@ Partial Public Class GeneratedScript_Pricing
         End If
         If bMatch Then
             fPrice = winPMC.ContainingUnit.Width
-            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Extended Arch 4 9-16", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.Success, m_iPriceBookID)
+            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Extended Arch 4 9-16", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.NoRound, m_iPriceBookID)
             fHistoryPrice = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.None, -1, "=", 11120, fHistoryPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 11120, fHistoryPrice, False)
         End If
 
         bMatch = winProps.iShape = WindowTypes.ExtendedArch AndAlso winProps.QV17_Frame_JambWidthAnswer <> "Unanswered" AndAlso IsVisible(winProps.Q17_Frame_JambWidth)
@@ -153,10 +153,10 @@ Partial Public Class GeneratedScript_Pricing
         End If
         If bMatch Then
             fPrice = winPMC.ContainingUnit.Width
-            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Extended Arch 9 1-4", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.Success, m_iPriceBookID)
+            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Extended Arch 9 1-4", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.NoRound, m_iPriceBookID)
             fHistoryPrice = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.None, -1, "=", 17884, fHistoryPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 17884, fHistoryPrice, False)
         End If
 
         bMatch = winProps.iShape = WindowTypes.ExtendedArch AndAlso winProps.QV17_Frame_JambWidthAnswer = "Other (Jamb Extension Included)"
@@ -165,10 +165,10 @@ Partial Public Class GeneratedScript_Pricing
         bMatch = bMatch AndAlso winProps.QV27_Frame_CustomJambOverallWidthFloatValue <= 12.25F
         If bMatch Then
             fPrice = winPMC.ContainingUnit.Width
-            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Extended Arch 12 1-4", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.Success, m_iPriceBookID)
+            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Extended Arch 12 1-4", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.NoRound, m_iPriceBookID)
             fHistoryPrice = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.None, -1, "=", 11129, fHistoryPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 11129, fHistoryPrice, False)
         End If
 
         ' Transom Ellipse
@@ -178,10 +178,10 @@ Partial Public Class GeneratedScript_Pricing
         End If
         If bMatch Then
             fPrice = winPMC.ContainingUnit.Width
-            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Ellipse 4 9-16", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.Success, m_iPriceBookID)
+            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Ellipse 4 9-16", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.NoRound, m_iPriceBookID)
             fHistoryPrice = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.None, -1, "=", 11094, fHistoryPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 11094, fHistoryPrice, False)
         End If
 
         bMatch = winProps.iShape = WindowTypes.Ellipse AndAlso winProps.QV17_Frame_JambWidthAnswer <> "Unanswered" AndAlso IsVisible(winProps.Q17_Frame_JambWidth)
@@ -199,10 +199,10 @@ Partial Public Class GeneratedScript_Pricing
         End If
         If bMatch Then
             fPrice = winPMC.ContainingUnit.Width
-            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Ellipse 9 1-4", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.Success, m_iPriceBookID)
+            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Ellipse 9 1-4", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.NoRound, m_iPriceBookID)
             fHistoryPrice = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.None, -1, "=", 17813, fHistoryPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 17813, fHistoryPrice, False)
         End If
 
         bMatch = winProps.iShape = WindowTypes.Ellipse AndAlso winProps.QV17_Frame_JambWidthAnswer = "Other (Jamb Extension Included)"
@@ -211,10 +211,10 @@ Partial Public Class GeneratedScript_Pricing
         bMatch = bMatch AndAlso winProps.QV27_Frame_CustomJambOverallWidthFloatValue <= 12.25F
         If bMatch Then
             fPrice = winPMC.ContainingUnit.Width
-            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Ellipse 12 1-4", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.Success, m_iPriceBookID)
+            fPrice = DirectCast(Me, Global.WeltaRia.VSAPKLibrary).DataAccess.LookupPricingDim("Transom Ellipse 12 1-4", "0", fPrice, 0, Global.WeltaRia.Data.PricingReturnCodes.NoRound, m_iPriceBookID)
             fHistoryPrice = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.None, -1, "=", 11100, fHistoryPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 11100, fHistoryPrice, False)
         End If
 
         ' Custom jamb widths over 12 1/4
@@ -229,7 +229,7 @@ Partial Public Class GeneratedScript_Pricing
             fPrice += 999998
             fHistoryPrice = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.None, -1, "=", 11491, fHistoryPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 11491, fHistoryPrice, False)
         End If
 
         bMatch = winProps.iShape = WindowTypes.Ellipse AndAlso winProps.QV17_Frame_JambWidthAnswer = "Other (Jamb Extension Included)"
@@ -242,7 +242,7 @@ Partial Public Class GeneratedScript_Pricing
             fPrice += 999998
             fHistoryPrice = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.None, -1, "=", 11516, fHistoryPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 11516, fHistoryPrice, False)
         End If
 
         bMatch = winProps.iShape = WindowTypes.Arch AndAlso winProps.QV17_Frame_JambWidthAnswer = "Other (Jamb Extension Included)"
@@ -253,7 +253,7 @@ Partial Public Class GeneratedScript_Pricing
             fPrice += 999998
             fHistoryPrice = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.None, -1, "=", 11529, fHistoryPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 11529, fHistoryPrice, False)
         End If
 
         bMatch = winProps.iShape = WindowTypes.ExtendedArch AndAlso winProps.QV17_Frame_JambWidthAnswer = "Other (Jamb Extension Included)"
@@ -264,7 +264,7 @@ Partial Public Class GeneratedScript_Pricing
             fPrice += 999998
             fHistoryPrice = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.None, -1, "=", 11539, fHistoryPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 11539, fHistoryPrice, False)
         End If
    End Sub
 End Class

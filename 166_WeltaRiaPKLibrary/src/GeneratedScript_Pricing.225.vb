@@ -73,7 +73,7 @@ Partial Public Class GeneratedScript_Pricing
                 dTempSum = dTempSum + (245)
                 dIndivPrice = dTempSum
                 dicMyPriceMods.SetPriceModValue("Shipping and Handling", dTempSum)
-                AddPricingHistory("Shipping and Handling", dTempSum, WindowCount, -1.0F, SubUnitTypes.None, -1.0F, "=", 77889, dIndivPrice, False)
+                AddPricingHistory("Shipping and Handling", dTempSum, WindowCount, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 77889, dIndivPrice, False)
             End If
             ' ---- Code generated from Case 'Bay Select' ----
 
@@ -82,7 +82,7 @@ Partial Public Class GeneratedScript_Pricing
                 dTempSum = dTempSum + (319)
                 dIndivPrice = dTempSum
                 dicMyPriceMods.SetPriceModValue("Shipping and Handling", dTempSum)
-                AddPricingHistory("Shipping and Handling", dTempSum, WindowCount, -1.0F, SubUnitTypes.None, -1.0F, "=", 77890, dIndivPrice, False)
+                AddPricingHistory("Shipping and Handling", dTempSum, WindowCount, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 77890, dIndivPrice, False)
             End If
             ' ---------------------------------------------------
             ' End generating code for Case Group- Shipping and Handling
@@ -97,7 +97,7 @@ Partial Public Class GeneratedScript_Pricing
                 dTempSum = dTempSum + (1887)
                 dIndivPrice = dTempSum
                 dicMyPriceMods.SetPriceModValue("Lift and Slide Handle", dTempSum)
-                AddPricingHistory("Lift and Slide Handle", dTempSum, WindowCount, -1.0F, SubUnitTypes.None, -1.0F, "=", 79941, dIndivPrice, False)
+                AddPricingHistory("Lift and Slide Handle", dTempSum, WindowCount, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 79941, dIndivPrice, False)
             End If
 
             ' This runs after the base 1887 case, so for frames over 81.1875 the 2070 amount is
@@ -107,7 +107,7 @@ Partial Public Class GeneratedScript_Pricing
                 dTempSum = dTempSum + (2070)
                 dIndivPrice = dTempSum
                 dicMyPriceMods.SetPriceModValue("Lift and Slide Handle", dTempSum)
-                AddPricingHistory("Lift and Slide Handle", dTempSum, WindowCount, -1.0F, SubUnitTypes.None, -1.0F, "=", 80387, dIndivPrice, False)
+                AddPricingHistory("Lift and Slide Handle", dTempSum, WindowCount, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 80387, dIndivPrice, False)
             End If
             ' ---- Code generated from Case 'Mulled selection' ----
 
@@ -120,7 +120,7 @@ Partial Public Class GeneratedScript_Pricing
                 ' = 3774. dIndivPrice keeps the factor 2, not the resulting amount.
                 dTempSum *= dicMyPriceMods.GetPriceModValue("Lift and Slide Handle")
                 dicMyPriceMods.SetPriceModValue("Lift and Slide Handle", dTempSum)
-                AddPricingHistory("Lift and Slide Handle", dTempSum, WindowCount, -1.0F, SubUnitTypes.None, -1.0F, "x", 79942, dIndivPrice, False)
+                AddPricingHistory("Lift and Slide Handle", dTempSum, WindowCount, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "x", 79942, dIndivPrice, False)
             End If
             ' ---------------------------------------------------
             ' End generating code for Case Group- Lift and Slide Handle

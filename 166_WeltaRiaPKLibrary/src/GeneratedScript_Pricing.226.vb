@@ -142,7 +142,7 @@ Partial Public Class GeneratedScript_Pricing
                 oPriceMods.SetPriceModValue("Paint - Grill", TempVal)
                 ' The operator argument records whether the step assigned ("=") or multiplied
                 ' ("x") the value.
-                AddPricingHistory("Paint - Grill", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "=", 78654, PriceModValue, False)
+                AddPricingHistory("Paint - Grill", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "=", 78654, PriceModValue, False)
             End If
             ' AndAlso binds tighter than OrElse, so the iGAI 6 and 7 exclusion applies only to
             ' "Painted Interior and Exterior". Exterior-only or interior-only grilles of type 6 or
@@ -155,7 +155,7 @@ Partial Public Class GeneratedScript_Pricing
                 TempVal = TempVal * oPriceMods.GetPriceModValue("Paint - Grill")
                 ' end of innermost formula
                 oPriceMods.SetPriceModValue("Paint - Grill", TempVal)
-                AddPricingHistory("Paint - Grill", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "x", 78655, PriceModValue, False)
+                AddPricingHistory("Paint - Grill", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "x", 78655, PriceModValue, False)
             End If
             ' For "Painted Interior and Exterior", this block and the one above split on iGAI.
             ' Each window gets either the 25 or the 47 rate, never both.
@@ -167,7 +167,7 @@ Partial Public Class GeneratedScript_Pricing
                 TempVal = TempVal * oPriceMods.GetPriceModValue("Paint - Grill")
                 ' end of innermost formula
                 oPriceMods.SetPriceModValue("Paint - Grill", TempVal)
-                AddPricingHistory("Paint - Grill", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "x", 78656, PriceModValue, False)
+                AddPricingHistory("Paint - Grill", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "x", 78656, PriceModValue, False)
             End If
             ' Two-colour painting is charged only for iGAI 6 or 7. With any other grille type this
             ' answer adds no rate, and "Paint - Grill" keeps the lite count from above.
@@ -179,7 +179,7 @@ Partial Public Class GeneratedScript_Pricing
                 TempVal = TempVal * oPriceMods.GetPriceModValue("Paint - Grill")
                 ' end of innermost formula
                 oPriceMods.SetPriceModValue("Paint - Grill", TempVal)
-                AddPricingHistory("Paint - Grill", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "x", 78657, PriceModValue, False)
+                AddPricingHistory("Paint - Grill", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "x", 78657, PriceModValue, False)
             End If
             ' Doubles the paint charge once when the colour answer that applies to the chosen
             ' configuration begins with "ST", in any case. With two colours either side qualifies,
@@ -197,7 +197,7 @@ Partial Public Class GeneratedScript_Pricing
                 TempVal = TempVal * oPriceMods.GetPriceModValue("Paint - Grill")
                 ' end of innermost formula
                 oPriceMods.SetPriceModValue("Paint - Grill", TempVal)
-                AddPricingHistory("Paint - Grill", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "x", 78658, PriceModValue, False)
+                AddPricingHistory("Paint - Grill", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "x", 78658, PriceModValue, False)
             End If
             ' Painted grill muntin
             If (oWinInfo.iPType = ProductTypes.Picture) Then
@@ -211,7 +211,7 @@ Partial Public Class GeneratedScript_Pricing
                 TempVal = TempVal * oPriceMods.GetPriceModValue("Paint - Grill")
                 ' end of innermost formula
                 oPriceMods.SetPriceModValue("Paint - Grill", TempVal)
-                AddPricingHistory("Paint - Grill", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "x", 78659, PriceModValue, False)
+                AddPricingHistory("Paint - Grill", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "x", 78659, PriceModValue, False)
             End If
             ' Painted grill muntin
             If (oWinInfo.iPType = ProductTypes.Picture_Vent_Cambered_Top) Then
@@ -222,7 +222,7 @@ Partial Public Class GeneratedScript_Pricing
                 TempVal = TempVal * oPriceMods.GetPriceModValue("Paint - Grill")
                 ' end of innermost formula
                 oPriceMods.SetPriceModValue("Paint - Grill", TempVal)
-                AddPricingHistory("Paint - Grill", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "x", 78660, PriceModValue, False)
+                AddPricingHistory("Paint - Grill", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "x", 78660, PriceModValue, False)
             End If
             ' Painted grill muntin
             If (oWinInfo.iPType = ProductTypes.Picture_Vent_Round_Top) Then
@@ -233,7 +233,7 @@ Partial Public Class GeneratedScript_Pricing
                 TempVal = TempVal * oPriceMods.GetPriceModValue("Paint - Grill")
                 ' end of innermost formula
                 oPriceMods.SetPriceModValue("Paint - Grill", TempVal)
-                AddPricingHistory("Paint - Grill", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "x", 78661, PriceModValue, False)
+                AddPricingHistory("Paint - Grill", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "x", 78661, PriceModValue, False)
             End If
             ' Black installation clips are no longer used, only black nailfin
             If ((oWinInfo.iSeriesID = 19 AndAlso oWinInfo.QV27_Frame_BrickmouldorNailFinAnswer = "None" AndAlso IsVisible(oWinInfo.Q27_Frame_BrickmouldorNailFin)) OrElse (oWinInfo.QV27_Frame_BrickmouldorNailFinAnswer = "Unanswered" AndAlso IsVisible(oWinInfo.Q27_Frame_BrickmouldorNailFin)) OrElse (oWinInfo.QV27_Frame_BrickmouldorNailFinAnswer = "Nail Fin Only" AndAlso IsVisible(oWinInfo.Q27_Frame_BrickmouldorNailFin))) AndAlso (oWinInfo.QV38_BaseColor_ExteriorAluminumBaseColorAnswer = "Unanswered" AndAlso IsVisible(oWinInfo.Q38_BaseColor_ExteriorAluminumBaseColor) OrElse (oWinInfo.QV38_BaseColor_ExteriorAluminumBaseColorAnswer = "White #141" AndAlso IsVisible(oWinInfo.Q38_BaseColor_ExteriorAluminumBaseColor)) OrElse (oWinInfo.QV38_BaseColor_ExteriorAluminumBaseColorAnswer = "White #137 (Cream)" AndAlso IsVisible(oWinInfo.Q38_BaseColor_ExteriorAluminumBaseColor)) OrElse (oWinInfo.QV38_BaseColor_ExteriorAluminumBaseColorAnswer = "White (K-1285)" AndAlso IsVisible(oWinInfo.Q38_BaseColor_ExteriorAluminumBaseColor))) Then
@@ -287,7 +287,7 @@ Partial Public Class GeneratedScript_Pricing
                 PriceModValue = TempVal
                 ' Set the custom pricing value for this price mod container
                 oPriceMods.SetPriceModValue("Custom Grill Price", TempVal)
-                AddPricingHistory("Custom Grill Price", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "=", 77905, PriceModValue, False)
+                AddPricingHistory("Custom Grill Price", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "=", 77905, PriceModValue, False)
             End If
             If oGa.iGAI = 1 Then
                 If oWinInfo.CFNotSet_IsTypicalGrillePattern Then
@@ -336,7 +336,7 @@ Partial Public Class GeneratedScript_Pricing
                 PriceModValue = TempVal
                 TempVal *= oPriceMods.GetPriceModValue("Custom Grill Price")
                 oPriceMods.SetPriceModValue("Custom Grill Price", TempVal)
-                AddPricingHistory("Custom Grill Price", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "x", 77906, PriceModValue, False)
+                AddPricingHistory("Custom Grill Price", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "x", 77906, PriceModValue, False)
             End If
             ' This is correct for all spacer bar models equal and non equal
             If oGa.iGAI = 6 _
@@ -350,7 +350,7 @@ Partial Public Class GeneratedScript_Pricing
                 PriceModValue = TempVal
                 TempVal *= oPriceMods.GetPriceModValue("Custom Grill Price")
                 oPriceMods.SetPriceModValue("Custom Grill Price", TempVal)
-                AddPricingHistory("Custom Grill Price", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "x", 77907, PriceModValue, False)
+                AddPricingHistory("Custom Grill Price", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "x", 77907, PriceModValue, False)
             End If
             ' This is to block pricing if grilles were chosen but no dimensional information could be collected.
             If oGa.iGAI = 8 Then
@@ -362,7 +362,7 @@ Partial Public Class GeneratedScript_Pricing
                 TempVal = TempVal + 999998.0
                 PriceModValue = TempVal
                 oPriceMods.SetPriceModValue("Custom Grill Price", TempVal)
-                AddPricingHistory("Custom Grill Price", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "=", 77908, PriceModValue, False)
+                AddPricingHistory("Custom Grill Price", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "=", 77908, PriceModValue, False)
             End If
             ' Any visible "Custom" glass answer puts the fixed 999998 into "Custom Glass Price".
             ' More than one such answer still sets it only once.
@@ -373,7 +373,7 @@ Partial Public Class GeneratedScript_Pricing
                 TempVal = TempVal + 999998.0
                 PriceModValue = TempVal
                 oPriceMods.SetPriceModValue("Custom Glass Price", TempVal)
-                AddPricingHistory("Custom Glass Price", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "=", 77909, PriceModValue, False)
+                AddPricingHistory("Custom Glass Price", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "=", 77909, PriceModValue, False)
             End If
             ' Picture types scale "Custom Grill Price" by 2, 3 or 4, as they do the paint charge.
             ' This also happens when no grille step ran for the window, in which case they scale
@@ -388,7 +388,7 @@ Partial Public Class GeneratedScript_Pricing
                 TempVal = TempVal * oPriceMods.GetPriceModValue("Custom Grill Price")
                 ' end of innermost formula
                 oPriceMods.SetPriceModValue("Custom Grill Price", TempVal)
-                AddPricingHistory("Custom Grill Price", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "x", 77910, PriceModValue, False)
+                AddPricingHistory("Custom Grill Price", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "x", 77910, PriceModValue, False)
             End If
             ' Grille price muntin
             If oWinInfo.iPType = ProductTypes.Picture_Vent_Cambered_Top Then
@@ -401,7 +401,7 @@ Partial Public Class GeneratedScript_Pricing
                 TempVal = TempVal * oPriceMods.GetPriceModValue("Custom Grill Price")
                 ' end of innermost formula
                 oPriceMods.SetPriceModValue("Custom Grill Price", TempVal)
-                AddPricingHistory("Custom Grill Price", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "x", 77911, PriceModValue, False)
+                AddPricingHistory("Custom Grill Price", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "x", 77911, PriceModValue, False)
             End If
             ' Grille price muntin
             If oWinInfo.iPType = ProductTypes.Picture_Vent_Round_Top Then
@@ -414,7 +414,7 @@ Partial Public Class GeneratedScript_Pricing
                 TempVal = TempVal * oPriceMods.GetPriceModValue("Custom Grill Price")
                 ' end of innermost formula
                 oPriceMods.SetPriceModValue("Custom Grill Price", TempVal)
-                AddPricingHistory("Custom Grill Price", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "x", 77912, PriceModValue, False)
+                AddPricingHistory("Custom Grill Price", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "x", 77912, PriceModValue, False)
             End If
             ' Checking for typical grille pattern in this line of code: "If ExcludeFromCustomGrillDimCalc = False Then"
             If (oWinInfo.iSeriesID = 4 AndAlso oWinInfo.QV20_Garden_DoorModelAnswer = "Cambered Top" AndAlso IsVisible(oWinInfo.Q20_Garden_DoorModel)) AndAlso oGa.iGAI = 1 Then
@@ -464,7 +464,7 @@ Partial Public Class GeneratedScript_Pricing
                 PriceModValue = TempVal
                 ' Set the custom pricing value for this price mod container
                 oPriceMods.SetPriceModValue("Grille Price", TempVal)
-                AddPricingHistory("Grille Price", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "=", 77913, PriceModValue, False)
+                AddPricingHistory("Grille Price", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "=", 77913, PriceModValue, False)
             End If
             If oWinInfo.iSeriesID = 4 AndAlso oWinInfo.QV20_Garden_DoorModelAnswer = "Cambered Top" AndAlso IsVisible(oWinInfo.Q20_Garden_DoorModel) _
                 AndAlso oGa.iGAI = 3 Then
@@ -496,7 +496,7 @@ Partial Public Class GeneratedScript_Pricing
                 PriceModValue = TempVal
                 ' Set the custom pricing value for this price mod container
                 oPriceMods.SetPriceModValue("Grille Price", TempVal)
-                AddPricingHistory("Grille Price", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "=", 77914, PriceModValue, False)
+                AddPricingHistory("Grille Price", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "=", 77914, PriceModValue, False)
             End If
             If (oWinInfo.iSeriesID = 4 AndAlso oWinInfo.QV20_Garden_DoorModelAnswer = "Cambered Top" AndAlso IsVisible(oWinInfo.Q20_Garden_DoorModel)) AndAlso oGa.iGAI = 4 Then
                 If oWinInfo.CFNotSet_IsTypicalGrillePattern Then
@@ -523,7 +523,7 @@ Partial Public Class GeneratedScript_Pricing
                 PriceModValue = TempVal
                 ' Set the custom pricing value for this price mod container
                 oPriceMods.SetPriceModValue("Grille Price", TempVal)
-                AddPricingHistory("Grille Price", TempVal, lWinCount, -1, SubUnitTypes.Window, -1, "=", 77915, PriceModValue, False)
+                AddPricingHistory("Grille Price", TempVal, lWinCount, -1, SubUnitTypes.NotSpecified, -1, "=", 77915, PriceModValue, False)
             End If
         Next
 
@@ -541,7 +541,7 @@ Partial Public Class GeneratedScript_Pricing
                                         New CustomPricingValueParam(m_CommonPriceMods, m_iPriceBookID))
             TempVal = PriceModValue
             m_CommonPriceMods.SetPriceModValue("Paint - Color Match", PriceModValue)
-            AddPricingHistory("Paint - Color Match", PriceModValue, -1, -1, SubUnitTypes.Window, -1, "=", 77916, TempVal, False)
+            AddPricingHistory("Paint - Color Match", PriceModValue, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 77916, TempVal, False)
             PriceModValue = 0.0
             PriceModValue = PriceModValue + 1022.0
             TempVal = PriceModValue
@@ -549,13 +549,13 @@ Partial Public Class GeneratedScript_Pricing
             PriceModValue *= m_CommonPriceMods.GetPriceModValue("Paint - Color Match")
             ' end of innermost formula
             m_CommonPriceMods.SetPriceModValue("Paint - Color Match", PriceModValue)
-            AddPricingHistory("Paint - Color Match", PriceModValue, -1, -1, SubUnitTypes.Window, -1, "x", 77917, TempVal, False)
+            AddPricingHistory("Paint - Color Match", PriceModValue, -1, -1, SubUnitTypes.NotSpecified, -1, "x", 77917, TempVal, False)
             ' Reproduction colours follow the same pattern at 279 each, so 3 colours give 837.
             PriceModValue = CustomValue("NoofUniqueReproductionColors", _
                                         New CustomPricingValueParam(m_CommonPriceMods, m_iPriceBookID))
             TempVal = PriceModValue
             m_CommonPriceMods.SetPriceModValue("Paint - Color Reproduction", PriceModValue)
-            AddPricingHistory("Paint - Color Reproduction", PriceModValue, -1, -1, SubUnitTypes.Window, -1, "=", 77918, TempVal, False)
+            AddPricingHistory("Paint - Color Reproduction", PriceModValue, -1, -1, SubUnitTypes.NotSpecified, -1, "=", 77918, TempVal, False)
             PriceModValue = 0.0
             PriceModValue = PriceModValue + 279.0
             TempVal = PriceModValue
@@ -563,7 +563,7 @@ Partial Public Class GeneratedScript_Pricing
             PriceModValue *= m_CommonPriceMods.GetPriceModValue("Paint - Color Reproduction")
             ' end of innermost formula
             m_CommonPriceMods.SetPriceModValue("Paint - Color Reproduction", PriceModValue)
-            AddPricingHistory("Paint - Color Reproduction", PriceModValue, -1, -1, SubUnitTypes.Window, -1, "x", 77919, TempVal, False)
+            AddPricingHistory("Paint - Color Reproduction", PriceModValue, -1, -1, SubUnitTypes.NotSpecified, -1, "x", 77919, TempVal, False)
         End If
 #End Region
 
@@ -615,7 +615,7 @@ Partial Public Class GeneratedScript_Pricing
                 PriceModValue = PriceModValue + 392.0
                 TempVal = PriceModValue
                 oPriceMods.SetPriceModValue("Custom Template", PriceModValue)
-                AddPricingHistory("Custom Template", PriceModValue, lWinIndex, -1, SubUnitTypes.Window, -1, "=", 77887, TempVal, False)
+                AddPricingHistory("Custom Template", PriceModValue, lWinIndex, -1, SubUnitTypes.NotSpecified, -1, "=", 77887, TempVal, False)
             End If
             ' Every series except 14, 16 and 20 gets R77050.
             If Not oWinInfo.iSeriesID = 20 AndAlso Not oWinInfo.iSeriesID = 14 AndAlso Not oWinInfo.iSeriesID = 14 AndAlso Not oWinInfo.iSeriesID = 16 Then
@@ -628,7 +628,7 @@ Partial Public Class GeneratedScript_Pricing
                 PriceModValue = PriceModValue + 159.0
                 TempVal = PriceModValue
                 oPriceMods.SetPriceModValue("Shipping and Handling", PriceModValue)
-                AddPricingHistory("Shipping and Handling", PriceModValue, lWinIndex, -1, SubUnitTypes.Window, -1, "=", 77888, TempVal, False)
+                AddPricingHistory("Shipping and Handling", PriceModValue, lWinIndex, -1, SubUnitTypes.NotSpecified, -1, "=", 77888, TempVal, False)
             End If
         Next
 #End Region

@@ -92,7 +92,7 @@ Partial Public Class GeneratedScript_Pricing
                 ' records a replacement, not an addition.
                 fByValue = fPriceValue
                 winPMC.SetPriceModValue("Security Bar", fPriceValue)
-                AddPricingHistory("Security Bar", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "=", 77971, fByValue, False)
+                AddPricingHistory("Security Bar", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 77971, fByValue, False)
             End If
 
             ' Every Giden unit doubles Security Bar, whether or not a security bar was chosen, for
@@ -107,7 +107,7 @@ Partial Public Class GeneratedScript_Pricing
                 fByValue = fPriceValue
                 fPriceValue = fPriceValue * winPMC.GetPriceModValue("Security Bar")
                 winPMC.SetPriceModValue("Security Bar", fPriceValue)
-                AddPricingHistory("Security Bar", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "x", 77972, fByValue, False)
+                AddPricingHistory("Security Bar", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "x", 77972, fByValue, False)
             End If
 
             If ((winProps.QV24_Hardware_FootlockAnswer = "Footlock") AndAlso (IsVisible(winProps.Q24_Hardware_Footlock))) Then
@@ -116,7 +116,7 @@ Partial Public Class GeneratedScript_Pricing
                 fPriceValue += 59
                 fByValue = fPriceValue
                 winPMC.SetPriceModValue("Footlock", fPriceValue)
-                AddPricingHistory("Footlock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "=", 77973, fByValue, False)
+                AddPricingHistory("Footlock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 77973, fByValue, False)
             End If
 
             ' AndAlso binds tighter than OrElse, so this is two cases: a master sliding unit whose
@@ -133,7 +133,7 @@ Partial Public Class GeneratedScript_Pricing
                 fByValue = fPriceValue
                 fPriceValue = fPriceValue * winPMC.GetPriceModValue("Footlock")
                 winPMC.SetPriceModValue("Footlock", fPriceValue)
-                AddPricingHistory("Footlock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "x", 77974, fByValue, False)
+                AddPricingHistory("Footlock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "x", 77974, fByValue, False)
             End If
 
             ' Steps 110 to 173 come in pairs. Each non-classic rule is followed by its classic
@@ -161,7 +161,7 @@ Partial Public Class GeneratedScript_Pricing
                 fByValue = fPriceValue
                 fPriceValue = winPMC.GetPriceModValue("Sill Finish") - fPriceValue
                 winPMC.SetPriceModValue("Sill Finish", fPriceValue)
-                AddPricingHistory("Sill Finish", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "-", 77975, fByValue, False)
+                AddPricingHistory("Sill Finish", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "-", 77975, fByValue, False)
             End If
 
             ' This rule is called after the Clear Anodized sill deduction at step 120. Anything it
@@ -222,7 +222,7 @@ Partial Public Class GeneratedScript_Pricing
                 fPriceValue += 147
                 fByValue = fPriceValue
                 winPMC.SetPriceModValue("Mortise No Keylock", fPriceValue)
-                AddPricingHistory("Mortise No Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "=", 77977, fByValue, False)
+                AddPricingHistory("Mortise No Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 77977, fByValue, False)
             End If
 
             ' The doubled quotes make the compared text Level 40 Handle w/ "D" Backplate, with
@@ -233,7 +233,7 @@ Partial Public Class GeneratedScript_Pricing
                 fPriceValue += 71
                 fByValue = fPriceValue
                 winPMC.SetPriceModValue("D With Keylock", fPriceValue)
-                AddPricingHistory("D With Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "=", 77976, fByValue, False)
+                AddPricingHistory("D With Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 77976, fByValue, False)
             End If
 
             ' This resets Mortise No Keylock to 0 and overrides the 147 from rule 77977 for the
@@ -245,7 +245,7 @@ Partial Public Class GeneratedScript_Pricing
                 ' With no amount added, the history shows "=" with 0 for this rule.
                 fByValue = fPriceValue
                 winPMC.SetPriceModValue("Mortise No Keylock", fPriceValue)
-                AddPricingHistory("Mortise No Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "=", 77978, fByValue, False)
+                AddPricingHistory("Mortise No Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 77978, fByValue, False)
             End If
 
             ' Every lock type containing "Mortise" qualifies here, not just one point or two
@@ -256,7 +256,7 @@ Partial Public Class GeneratedScript_Pricing
                 fPriceValue += 218
                 fByValue = fPriceValue
                 winPMC.SetPriceModValue("Mortise With Keylock", fPriceValue)
-                AddPricingHistory("Mortise With Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "=", 77979, fByValue, False)
+                AddPricingHistory("Mortise With Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 77979, fByValue, False)
             End If
 
             ' Any one color branch sets 218, the same value rule 77979 may have set already. Only
@@ -268,7 +268,7 @@ Partial Public Class GeneratedScript_Pricing
                 fPriceValue += 218
                 fByValue = fPriceValue
                 winPMC.SetPriceModValue("Mortise With Keylock", fPriceValue)
-                AddPricingHistory("Mortise With Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "=", 77980, fByValue, False)
+                AddPricingHistory("Mortise With Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 77980, fByValue, False)
             End If
 
             ' Brass PVD Finish replaces the 218 set above with 725. Order decides which value
@@ -279,7 +279,7 @@ Partial Public Class GeneratedScript_Pricing
                 fPriceValue += 725
                 fByValue = fPriceValue
                 winPMC.SetPriceModValue("Mortise With Keylock", fPriceValue)
-                AddPricingHistory("Mortise With Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "=", 77981, fByValue, False)
+                AddPricingHistory("Mortise With Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 77981, fByValue, False)
             End If
 
             ' For a center-panel master sliding or Giden unit with Mortise One Point and a
@@ -296,7 +296,7 @@ Partial Public Class GeneratedScript_Pricing
                 fByValue = fPriceValue
                 fPriceValue = winPMC.GetPriceModValue("Mortise With Keylock") - fPriceValue
                 winPMC.SetPriceModValue("Mortise With Keylock", fPriceValue)
-                AddPricingHistory("Mortise With Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "-", 77982, fByValue, False)
+                AddPricingHistory("Mortise With Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "-", 77982, fByValue, False)
             End If
 
             ' Series 2 and 19 with a one- or two-point mortise in Euro Brushed Chrome and a
@@ -307,7 +307,7 @@ Partial Public Class GeneratedScript_Pricing
                 fPriceValue = 0
                 fByValue = fPriceValue
                 winPMC.SetPriceModValue("Mortise With Keylock", fPriceValue)
-                AddPricingHistory("Mortise With Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "=", 80286, fByValue, False)
+                AddPricingHistory("Mortise With Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 80286, fByValue, False)
             End If
 
             ' This is the same zeroing as rule 80286, applied to series 23 and 24. It must also
@@ -317,7 +317,7 @@ Partial Public Class GeneratedScript_Pricing
                 fPriceValue = 0
                 fByValue = fPriceValue
                 winPMC.SetPriceModValue("Mortise With Keylock", fPriceValue)
-                AddPricingHistory("Mortise With Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "=", 90015, fByValue, False)
+                AddPricingHistory("Mortise With Keylock", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 90015, fByValue, False)
             End If
 
             ' Mortise 2 Pt is a separate price mod from Mortise With Keylock. A two-point mortise
@@ -328,7 +328,7 @@ Partial Public Class GeneratedScript_Pricing
                 fPriceValue += 270
                 fByValue = fPriceValue
                 winPMC.SetPriceModValue("Mortise 2 Pt", fPriceValue)
-                AddPricingHistory("Mortise 2 Pt", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "=", 77983, fByValue, False)
+                AddPricingHistory("Mortise 2 Pt", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 77983, fByValue, False)
             End If
 
             ' The 37 is set with "=" on this unit's price mods. Repeated runs for the same unit
@@ -339,7 +339,7 @@ Partial Public Class GeneratedScript_Pricing
                 fPriceValue += 37
                 fByValue = fPriceValue
                 winPMC.SetPriceModValue("Keyed Alike Price", fPriceValue)
-                AddPricingHistory("Keyed Alike Price", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "=", 77984, fByValue, False)
+                AddPricingHistory("Keyed Alike Price", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 77984, fByValue, False)
             End If
 
             ' Recess pricing is called only for Giden units, after all lock rules have run.
@@ -385,35 +385,35 @@ Partial Public Class GeneratedScript_Pricing
                 ' glass prices must run before this block.
                 fPriceValue = fPriceValue * winPMC.GetPriceModValue("Grey Glass")
                 winPMC.SetPriceModValue("Grey Glass", fPriceValue)
-                AddPricingHistory("Grey Glass", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "x", 78689, fByValue, False)
+                AddPricingHistory("Grey Glass", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "x", 78689, fByValue, False)
 
                 fPriceValue = 0
                 fPriceValue += 1.2F
                 fByValue = fPriceValue
                 fPriceValue = fPriceValue * winPMC.GetPriceModValue("Laminated Glass")
                 winPMC.SetPriceModValue("Laminated Glass", fPriceValue)
-                AddPricingHistory("Laminated Glass", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "x", 78690, fByValue, False)
+                AddPricingHistory("Laminated Glass", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "x", 78690, fByValue, False)
 
                 fPriceValue = 0
                 fPriceValue += 1.2F
                 fByValue = fPriceValue
                 fPriceValue = fPriceValue * winPMC.GetPriceModValue("Sandblast Glass")
                 winPMC.SetPriceModValue("Sandblast Glass", fPriceValue)
-                AddPricingHistory("Sandblast Glass", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "x", 78691, fByValue, False)
+                AddPricingHistory("Sandblast Glass", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "x", 78691, fByValue, False)
 
                 fPriceValue = 0
                 fPriceValue += 1.2F
                 fByValue = fPriceValue
                 fPriceValue = fPriceValue * winPMC.GetPriceModValue("Triple Thermo")
                 winPMC.SetPriceModValue("Triple Thermo", fPriceValue)
-                AddPricingHistory("Triple Thermo", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "x", 78692, fByValue, False)
+                AddPricingHistory("Triple Thermo", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "x", 78692, fByValue, False)
 
                 fPriceValue = 0
                 fPriceValue += 1.2F
                 fByValue = fPriceValue
                 fPriceValue = fPriceValue * winPMC.GetPriceModValue("V-Groove Glass")
                 winPMC.SetPriceModValue("V-Groove Glass", fPriceValue)
-                AddPricingHistory("V-Groove Glass", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.Unknown, -1, "x", 78693, fByValue, False)
+                AddPricingHistory("V-Groove Glass", fPriceValue, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "x", 78693, fByValue, False)
             End If
     End Sub
 End Class

@@ -37,19 +37,19 @@ Partial Public Class GeneratedScript_Pricing
            ' short-circuits, so every property here is read on every call, even for a unit that
            ' is not a transom frame.
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 36) And _
               (winProps.DV66_FrameHeightValue > 27.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV17_Frame_JambWidthAnswer = "4 5/8"" (Standard Jamb Width - No Extension)") Or _
               (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue > 27.875) And _
               (winProps.DV66_FrameHeightValue <= 36) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV17_Frame_JambWidthAnswer = "5 1/2"" (Standard Jamb Width - No Extension)") Or _
               (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 36) And _
               (winProps.DV66_FrameHeightValue > 27.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
@@ -73,19 +73,19 @@ Partial Public Class GeneratedScript_Pricing
            ' value also falls in a range matches two blocks. Both then write "Base Price" and
            ' both add a history row, the later block writing last.
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 36) And _
               (winProps.DV66_FrameHeightValue > 27.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV17_Frame_JambWidthAnswer = "6 5/8"" (Standard Jamb Width - No Extension)") Or _
               (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 36) And _
               (winProps.DV66_FrameHeightValue > 27.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV17_Frame_JambWidthAnswer = "7 1/4"" (Standard Jamb Width - No Extension)") Or _
               (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 36) And _
               (winProps.DV66_FrameHeightValue > 27.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
@@ -100,7 +100,7 @@ Partial Public Class GeneratedScript_Pricing
            ' 9.875 or 11.625 tables. Each range excludes its lower bound and includes its upper
            ' one, here above 8.875 up to 9.75.
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 36) And _
               (winProps.DV66_FrameHeightValue > 27.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
@@ -113,7 +113,7 @@ Partial Public Class GeneratedScript_Pricing
            End If
            ' Custom widths above 9.75 up to 11.5 use the 9.875 table.
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 36) And _
               (winProps.DV66_FrameHeightValue > 27.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
@@ -127,7 +127,7 @@ Partial Public Class GeneratedScript_Pricing
            ' Custom widths above 11.5 up to 13.5 use the 11.625 table. Wider custom jambs match
            ' no block in this band.
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 36) And _
               (winProps.DV66_FrameHeightValue > 27.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
@@ -141,19 +141,19 @@ Partial Public Class GeneratedScript_Pricing
            ' Every band boundary is a multiple of 1/8 and so is exact in binary, so a height of
            ' exactly 27.875 compares as equal and falls in this lower band, not the one above.
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 27.875) And _
               (winProps.DV66_FrameHeightValue > 19.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV17_Frame_JambWidthAnswer = "4 5/8"" (Standard Jamb Width - No Extension)") Or _
               (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue > 19.875) And _
               (winProps.DV66_FrameHeightValue <= 27.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV17_Frame_JambWidthAnswer = "5 1/2"" (Standard Jamb Width - No Extension)") Or _
               (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 27.875) And _
               (winProps.DV66_FrameHeightValue > 19.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
@@ -167,19 +167,19 @@ Partial Public Class GeneratedScript_Pricing
            ' every branch of every block in the band and in the neighbouring band, so the bands
            ' still meet at one value without overlap.
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 27.875) And _
               (winProps.DV66_FrameHeightValue > 19.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV17_Frame_JambWidthAnswer = "6 5/8"" (Standard Jamb Width - No Extension)") Or _
               (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 27.875) And _
               (winProps.DV66_FrameHeightValue > 19.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV17_Frame_JambWidthAnswer = "7 1/4"" (Standard Jamb Width - No Extension)") Or _
               (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 27.875) And _
               (winProps.DV66_FrameHeightValue > 19.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
@@ -191,7 +191,7 @@ Partial Public Class GeneratedScript_Pricing
                Me.AddPricingHistory("Base Price", basePrice, iUnit, -1, -1, -1, "=", 56940, basePrice)
            End If
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 27.875) And _
               (winProps.DV66_FrameHeightValue > 19.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
@@ -203,7 +203,7 @@ Partial Public Class GeneratedScript_Pricing
                Me.AddPricingHistory("Base Price", basePrice, iUnit, -1, -1, -1, "=", 56941, basePrice)
            End If
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 27.875) And _
               (winProps.DV66_FrameHeightValue > 19.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
@@ -215,7 +215,7 @@ Partial Public Class GeneratedScript_Pricing
                Me.AddPricingHistory("Base Price", basePrice, iUnit, -1, -1, -1, "=", 56942, basePrice)
            End If
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 27.875) And _
               (winProps.DV66_FrameHeightValue > 19.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
@@ -229,19 +229,19 @@ Partial Public Class GeneratedScript_Pricing
            ' The middle band runs from above 12.875 up to 19.875. Its five blocks mirror the H28
            ' and H20 blocks, with only the height test, table prefix and rule number changed.
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue > 12.875) And _
               (winProps.DV66_FrameHeightValue <= 19.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV17_Frame_JambWidthAnswer = "4 5/8"" (Standard Jamb Width - No Extension)") Or _
               (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue > 12.875) And _
               (winProps.DV66_FrameHeightValue <= 19.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV17_Frame_JambWidthAnswer = "5 1/2"" (Standard Jamb Width - No Extension)") Or _
               (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue > 12.875) And _
               (winProps.DV66_FrameHeightValue <= 19.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
@@ -252,19 +252,19 @@ Partial Public Class GeneratedScript_Pricing
                Me.AddPricingHistory("Base Price", basePrice, iUnit, -1, -1, -1, "=", 56933, basePrice)
            End If
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 19.875) And _
               (winProps.DV66_FrameHeightValue > 12.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV17_Frame_JambWidthAnswer = "6 5/8"" (Standard Jamb Width - No Extension)") Or _
               (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue > 12.875) And _
               (winProps.DV66_FrameHeightValue <= 19.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV17_Frame_JambWidthAnswer = "7 1/4"" (Standard Jamb Width - No Extension)") Or _
               (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue > 12.875) And _
               (winProps.DV66_FrameHeightValue <= 19.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
@@ -276,7 +276,7 @@ Partial Public Class GeneratedScript_Pricing
                Me.AddPricingHistory("Base Price", basePrice, iUnit, -1, -1, -1, "=", 56934, basePrice)
            End If
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue > 12.875) And _
               (winProps.DV66_FrameHeightValue <= 19.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
@@ -288,7 +288,7 @@ Partial Public Class GeneratedScript_Pricing
                Me.AddPricingHistory("Base Price", basePrice, iUnit, -1, -1, -1, "=", 56935, basePrice)
            End If
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue > 12.875) And _
               (winProps.DV66_FrameHeightValue <= 19.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
@@ -300,7 +300,7 @@ Partial Public Class GeneratedScript_Pricing
                Me.AddPricingHistory("Base Price", basePrice, iUnit, -1, -1, -1, "=", 56936, basePrice)
            End If
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue > 12.875) And _
               (winProps.DV66_FrameHeightValue <= 19.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
@@ -314,17 +314,17 @@ Partial Public Class GeneratedScript_Pricing
            ' This band has no lower bound on height: any height up to 12.875, including zero or a
            ' negative value, picks the H10 tables.
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 12.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV17_Frame_JambWidthAnswer = "4 5/8"" (Standard Jamb Width - No Extension)") Or _
               (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 12.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV17_Frame_JambWidthAnswer = "5 1/2"" (Standard Jamb Width - No Extension)") Or _
               (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 12.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV27_Frame_CustomJambOverallWidthFloatValue < 6.25) Then
@@ -334,17 +334,17 @@ Partial Public Class GeneratedScript_Pricing
                Me.AddPricingHistory("Base Price", basePrice, iUnit, -1, -1, -1, "=", 56926, basePrice)
            End If
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 12.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV17_Frame_JambWidthAnswer = "6 5/8"" (Standard Jamb Width - No Extension)") Or _
               (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 12.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV17_Frame_JambWidthAnswer = "7 1/4"" (Standard Jamb Width - No Extension)") Or _
               (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 12.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV27_Frame_CustomJambOverallWidthFloatValue <= 8.875) And _
@@ -355,7 +355,7 @@ Partial Public Class GeneratedScript_Pricing
                Me.AddPricingHistory("Base Price", basePrice, iUnit, -1, -1, -1, "=", 56928, basePrice)
            End If
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 12.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV27_Frame_CustomJambOverallWidthFloatValue <= 9.75) And _
@@ -366,7 +366,7 @@ Partial Public Class GeneratedScript_Pricing
                Me.AddPricingHistory("Base Price", basePrice, iUnit, -1, -1, -1, "=", 56929, basePrice)
            End If
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 12.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV27_Frame_CustomJambOverallWidthFloatValue <= 11.5) And _
@@ -377,7 +377,7 @@ Partial Public Class GeneratedScript_Pricing
                Me.AddPricingHistory("Base Price", basePrice, iUnit, -1, -1, -1, "=", 56930, basePrice)
            End If
            If (winProps.iPType = ProductTypes.TransomFrame) And _
-              (winProps.iShape = WindowTypes.Rectangular) And _
+              (winProps.iShape = WindowTypes.Rectangle) And _
               (winProps.DV66_FrameHeightValue <= 12.875) And _
               (winProps.QV154_Frame_TransomFrameMaterialAnswer = "Welded PVC") And _
               (winProps.QV27_Frame_CustomJambOverallWidthFloatValue <= 13.5) And _

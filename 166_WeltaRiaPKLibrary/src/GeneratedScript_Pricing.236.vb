@@ -22,7 +22,7 @@ Partial Public Class GeneratedScript_Pricing
 			fCurrentPrice += 5473.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78384, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78384, fCalculatedPrice, False)
 		End If
 		' The two jamb tests are separate Ifs, but they compare against different strings, so at
 		' most one of them runs per call.
@@ -31,7 +31,7 @@ Partial Public Class GeneratedScript_Pricing
 			fCurrentPrice += 5667.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78386, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78386, fCalculatedPrice, False)
 		End If
 	End Sub
 	''' <summary>
@@ -109,14 +109,14 @@ ExprEnd7:
 			fCurrentPrice += 4557.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78391, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78391, fCalculatedPrice, False)
 		End If
 		If winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""" Then
 			fCurrentPrice = 0.0F
 			fCurrentPrice += 4751.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78393, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78393, fCalculatedPrice, False)
 		End If
 	End Sub
 	<JitInPKCaching()> Private Sub GeneratePriceMods_PB9_R82638(ByVal wsProps As WindowSetInfo_PB9, ByVal winProps As WindowInfo_PB9, ByVal gaProps As GrilleAppInfo_PB9, ByVal winPMC As PriceModContainer, ByVal iUnit As Int32)
@@ -127,14 +127,14 @@ ExprEnd7:
 			fCurrentPrice += 6338.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78392, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78392, fCalculatedPrice, False)
 		End If
 		If winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""" Then
 			fCurrentPrice = 0.0F
 			fCurrentPrice += 6532.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78394, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78394, fCalculatedPrice, False)
 		End If
 	End Sub
 	''' <summary>
@@ -195,14 +195,14 @@ ExprEnd7:
 			fCurrentPrice += 5081.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78395, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78395, fCalculatedPrice, False)
 		End If
 		If winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""" Then
 			fCurrentPrice = 0.0F
 			fCurrentPrice += 5321.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78397, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78397, fCalculatedPrice, False)
 		End If
 	End Sub
 	<JitInPKCaching()> Private Sub GeneratePriceMods_PB9_R82639(ByVal wsProps As WindowSetInfo_PB9, ByVal winProps As WindowInfo_PB9, ByVal gaProps As GrilleAppInfo_PB9, ByVal winPMC As PriceModContainer, ByVal iUnit As Int32)
@@ -213,14 +213,14 @@ ExprEnd7:
 			fCurrentPrice += 7470.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78396, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78396, fCalculatedPrice, False)
 		End If
 		If winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""" Then
 			fCurrentPrice = 0.0F
 			fCurrentPrice += 7710.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78398, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78398, fCalculatedPrice, False)
 		End If
 	End Sub
 	''' <summary>
@@ -303,14 +303,14 @@ ExprEnd8:
 			fCurrentPrice += 5000.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78403, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78403, fCalculatedPrice, False)
 		End If
 		If winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""" Then
 			fCurrentPrice = 0.0F
 			fCurrentPrice += 5194.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78405, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78405, fCalculatedPrice, False)
 		End If
 	End Sub
 	<JitInPKCaching()> Private Sub GeneratePriceMods_PB9_R82642(ByVal wsProps As WindowSetInfo_PB9, ByVal winProps As WindowInfo_PB9, ByVal gaProps As GrilleAppInfo_PB9, ByVal winPMC As PriceModContainer, ByVal iUnit As Int32)
@@ -321,14 +321,14 @@ ExprEnd8:
 			fCurrentPrice += 7088.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78404, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78404, fCalculatedPrice, False)
 		End If
 		If winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""" Then
 			fCurrentPrice = 0.0F
 			fCurrentPrice += 7281.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78406, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78406, fCalculatedPrice, False)
 		End If
 	End Sub
 	''' <summary>
@@ -390,14 +390,14 @@ ExprEnd7:
 			fCurrentPrice += 5392.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78407, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78407, fCalculatedPrice, False)
 		End If
 		If winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""" Then
 			fCurrentPrice = 0.0F
 			fCurrentPrice += 5633.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78409, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78409, fCalculatedPrice, False)
 		End If
 	End Sub
 	<JitInPKCaching()> Private Sub GeneratePriceMods_PB9_R82644(ByVal wsProps As WindowSetInfo_PB9, ByVal winProps As WindowInfo_PB9, ByVal gaProps As GrilleAppInfo_PB9, ByVal winPMC As PriceModContainer, ByVal iUnit As Int32)
@@ -408,14 +408,14 @@ ExprEnd7:
 			fCurrentPrice += 7624.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78408, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78408, fCalculatedPrice, False)
 		End If
 		If winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""" Then
 			fCurrentPrice = 0.0F
 			fCurrentPrice += 7865.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 78410, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 78410, fCalculatedPrice, False)
 		End If
 	End Sub
 	<JitInPKCaching()> Private Sub GeneratePriceMods_PB9_R77249(ByVal wsProps As WindowSetInfo_PB9, ByVal winProps As WindowInfo_PB9, ByVal gaProps As GrilleAppInfo_PB9, ByVal winPMC As PriceModContainer, ByVal iUnit As Int32)
@@ -428,7 +428,7 @@ ExprEnd7:
 			fCurrentPrice += 999998.0F
 			fCalculatedPrice = fCurrentPrice
 			winPMC.SetPriceModValue("Base Price", fCurrentPrice)
-			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.Unknown, -1.0F, "=", 77953, fCalculatedPrice, False)
+			AddPricingHistory("Base Price", fCurrentPrice, iUnit, -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 77953, fCalculatedPrice, False)
 		End If
 	End Sub
 #End Region 'GPM GeneratedPriceMods_PB9 Methods

@@ -23,7 +23,7 @@ Partial Public Class GeneratedScript_Pricing
             ' never shows a change against an earlier base price.
             fPrevPrice = fNewPrice
             winPMC.SetPriceModValue("Base Price", fNewPrice)
-            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.None, -1.0!, "=", 78728, fPrevPrice, False)
+            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 78728, fPrevPrice, False)
         End If
         ' Both depth groups compare whole strings, inch mark and space included. An answer written
         ' as 5.375 or 5-3/8 matches neither group and sets no price.
@@ -33,7 +33,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPrice += 6512.0!
             fPrevPrice = fNewPrice
             winPMC.SetPriceModValue("Base Price", fNewPrice)
-            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.None, -1.0!, "=", 78730, fPrevPrice, False)
+            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 78730, fPrevPrice, False)
         End If
     End Sub
     ''' <summary>
@@ -50,7 +50,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPrice += 9910.0!
             fPrevPrice = fNewPrice
             winPMC.SetPriceModValue("Base Price", fNewPrice)
-            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.None, -1.0!, "=", 78729, fPrevPrice, False)
+            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 78729, fPrevPrice, False)
         End If
         If ((winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") _
             OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""")) Then
@@ -58,7 +58,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPrice += 10150.0!
             fPrevPrice = fNewPrice
             winPMC.SetPriceModValue("Base Price", fNewPrice)
-            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.None, -1.0!, "=", 78731, fPrevPrice, False)
+            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 78731, fPrevPrice, False)
         End If
     End Sub
     ''' <summary>
@@ -185,7 +185,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPrice += 4474.0!
             fPrevPrice = fNewPrice
             winPMC.SetPriceModValue("Base Price", fNewPrice)
-            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.None, -1.0!, "=", 78732, fPrevPrice, False)
+            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 78732, fPrevPrice, False)
         End If
         If ((winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") _
             OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""")) Then
@@ -193,7 +193,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPrice += 4645.0!
             fPrevPrice = fNewPrice
             winPMC.SetPriceModValue("Base Price", fNewPrice)
-            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.None, -1.0!, "=", 78734, fPrevPrice, False)
+            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 78734, fPrevPrice, False)
         End If
     End Sub
     ''' <summary>
@@ -209,7 +209,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPrice += 6862.0!
             fPrevPrice = fNewPrice
             winPMC.SetPriceModValue("Base Price", fNewPrice)
-            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.None, -1.0!, "=", 78733, fPrevPrice, False)
+            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 78733, fPrevPrice, False)
         End If
         If ((winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") _
             OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""")) Then
@@ -217,7 +217,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPrice += 7034.0!
             fPrevPrice = fNewPrice
             winPMC.SetPriceModValue("Base Price", fNewPrice)
-            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.None, -1.0!, "=", 78735, fPrevPrice, False)
+            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 78735, fPrevPrice, False)
         End If
     End Sub
     ''' <summary>
@@ -288,7 +288,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPrice += 4829.0!
             fPrevPrice = fNewPrice
             winPMC.SetPriceModValue("Base Price", fNewPrice)
-            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.None, -1.0!, "=", 78736, fPrevPrice, False)
+            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 78736, fPrevPrice, False)
         End If
         If ((winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") _
             OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""")) Then
@@ -296,7 +296,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPrice += 5023.0!
             fPrevPrice = fNewPrice
             winPMC.SetPriceModValue("Base Price", fNewPrice)
-            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.None, -1.0!, "=", 78738, fPrevPrice, False)
+            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 78738, fPrevPrice, False)
         End If
     End Sub
     ''' <summary>
@@ -312,7 +312,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPrice += 7713.0!
             fPrevPrice = fNewPrice
             winPMC.SetPriceModValue("Base Price", fNewPrice)
-            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.None, -1.0!, "=", 78737, fPrevPrice, False)
+            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 78737, fPrevPrice, False)
         End If
         If ((winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") _
             OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""")) Then
@@ -320,7 +320,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPrice += 7906.0!
             fPrevPrice = fNewPrice
             winPMC.SetPriceModValue("Base Price", fNewPrice)
-            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.None, -1.0!, "=", 78739, fPrevPrice, False)
+            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 78739, fPrevPrice, False)
         End If
     End Sub
     ''' <summary>
@@ -389,7 +389,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPrice += 5628.0!
             fPrevPrice = fNewPrice
             winPMC.SetPriceModValue("Base Price", fNewPrice)
-            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.None, -1.0!, "=", 78740, fPrevPrice, False)
+            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 78740, fPrevPrice, False)
         End If
         If ((winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") _
             OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""")) Then
@@ -397,7 +397,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPrice += 5821.0!
             fPrevPrice = fNewPrice
             winPMC.SetPriceModValue("Base Price", fNewPrice)
-            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.None, -1.0!, "=", 78742, fPrevPrice, False)
+            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 78742, fPrevPrice, False)
         End If
     End Sub
     ''' <summary>
@@ -413,7 +413,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPrice += 8962.0!
             fPrevPrice = fNewPrice
             winPMC.SetPriceModValue("Base Price", fNewPrice)
-            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.None, -1.0!, "=", 78741, fPrevPrice, False)
+            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 78741, fPrevPrice, False)
         End If
         If ((winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") _
             OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""")) Then
@@ -421,7 +421,7 @@ Partial Public Class GeneratedScript_Pricing
             fNewPrice += 9156.0!
             fPrevPrice = fNewPrice
             winPMC.SetPriceModValue("Base Price", fNewPrice)
-            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.None, -1.0!, "=", 78743, fPrevPrice, False)
+            AddPricingHistory("Base Price", fNewPrice, CSng(iUnit), -1.0!, SubUnitTypes.NotSpecified, -1.0!, "=", 78743, fPrevPrice, False)
         End If
     End Sub
     ''' <summary>

@@ -47,7 +47,7 @@ Partial Public Class GeneratedScript_Pricing
 
             ' Sets the price before the history entry, and both record the same number.
             winPMC.SetPriceModValue("Base Price", ReplaceDimValue)
-            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.None, -1, "=", 15719, SaveDimValue, False)
+            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 15719, SaveDimValue, False)
 
         End If
 
@@ -79,7 +79,7 @@ Partial Public Class GeneratedScript_Pricing
             SaveDimValue = ReplaceDimValue
 
             winPMC.SetPriceModValue("Base Price", ReplaceDimValue)
-            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.None, -1, "=", 56915, SaveDimValue, False)
+            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 56915, SaveDimValue, False)
 
         End If
 
@@ -109,7 +109,7 @@ Partial Public Class GeneratedScript_Pricing
             SaveDimValue = ReplaceDimValue
 
             winPMC.SetPriceModValue("Base Price", ReplaceDimValue)
-            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.None, -1, "=", 56918, SaveDimValue, False)
+            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 56918, SaveDimValue, False)
 
         End If
 
@@ -140,7 +140,7 @@ Partial Public Class GeneratedScript_Pricing
             SaveDimValue = ReplaceDimValue
 
             winPMC.SetPriceModValue("Base Price", ReplaceDimValue)
-            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.None, -1, "=", 56919, SaveDimValue, False)
+            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 56919, SaveDimValue, False)
 
         End If
 
@@ -170,7 +170,7 @@ Partial Public Class GeneratedScript_Pricing
             SaveDimValue = ReplaceDimValue
 
             winPMC.SetPriceModValue("Base Price", ReplaceDimValue)
-            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.None, -1, "=", 56921, SaveDimValue, False)
+            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 56921, SaveDimValue, False)
 
         End If
 
@@ -199,7 +199,7 @@ Partial Public Class GeneratedScript_Pricing
             SaveDimValue = ReplaceDimValue
 
             winPMC.SetPriceModValue("Base Price", ReplaceDimValue)
-            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.None, -1, "=", 56922, SaveDimValue, False)
+            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 56922, SaveDimValue, False)
 
         End If
 
@@ -228,7 +228,7 @@ Partial Public Class GeneratedScript_Pricing
             SaveDimValue = ReplaceDimValue
 
             winPMC.SetPriceModValue("Base Price", ReplaceDimValue)
-            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.None, -1, "=", 56923, SaveDimValue, False)
+            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 56923, SaveDimValue, False)
 
         End If
 
@@ -259,7 +259,7 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Base Price", ReplaceDimValue)
             ' Each block passes its own number to the history, so entries from different blocks
             ' can be told apart.
-            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.None, -1, "=", 56924, SaveDimValue, False)
+            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 56924, SaveDimValue, False)
 
         End If
 
@@ -285,7 +285,7 @@ Partial Public Class GeneratedScript_Pricing
             ' "Base Price" is the same key the table blocks use, so this replaces their value
             ' rather than adding to it.
             winPMC.SetPriceModValue("Base Price", ReplaceDimValue)
-            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.None, -1, "=", 76992, SaveDimValue, False)
+            AddPricingHistory("Base Price", ReplaceDimValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 76992, SaveDimValue, False)
 
         End If
 

@@ -117,7 +117,7 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Base Price", total)
             ' The history entry is written only when a price is set, and it carries the same
             ' figure the container was given.
-            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78485, value, False)
+            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78485, value, False)
         End If
         ' One answer can equal only one of the strings, so these two tests exclude each other. At
         ' most one base price and one history entry come out of this method.
@@ -129,7 +129,7 @@ Partial Public Class GeneratedScript_Pricing
             total = total + 6186
             value = total
             winPMC.SetPriceModValue("Base Price", total)
-            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78487, value, False)
+            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78487, value, False)
         End If
     End Sub
     ''' <summary>
@@ -148,7 +148,7 @@ Partial Public Class GeneratedScript_Pricing
             total = total + 10555
             value = total
             winPMC.SetPriceModValue("Base Price", total)
-            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78486, value, False)
+            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78486, value, False)
         End If
         If (winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""") Then
             ' Added based on base jamb 
@@ -158,7 +158,7 @@ Partial Public Class GeneratedScript_Pricing
             total = total + 10653
             value = total
             winPMC.SetPriceModValue("Base Price", total)
-            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78488, value, False)
+            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78488, value, False)
         End If
     End Sub
     ''' <summary>
@@ -225,7 +225,7 @@ Partial Public Class GeneratedScript_Pricing
             total = total + 6468
             value = total
             winPMC.SetPriceModValue("Base Price", total)
-            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78491, value, False)
+            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78491, value, False)
         End If
         If (winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""") Then
             ' Added based on base jamb 
@@ -235,7 +235,7 @@ Partial Public Class GeneratedScript_Pricing
             total = total + 6576
             value = total
             winPMC.SetPriceModValue("Base Price", total)
-            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78493, value, False)
+            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78493, value, False)
         End If
     End Sub
     ''' <summary>
@@ -253,7 +253,7 @@ Partial Public Class GeneratedScript_Pricing
             total = total + 11652
             value = total
             winPMC.SetPriceModValue("Base Price", total)
-            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78492, value, False)
+            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78492, value, False)
         End If
         If (winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""") Then
             ' Added based on base jamb 
@@ -263,7 +263,7 @@ Partial Public Class GeneratedScript_Pricing
             total = total + 11760
             value = total
             winPMC.SetPriceModValue("Base Price", total)
-            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78494, value, False)
+            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78494, value, False)
         End If
     End Sub
     ''' <summary>
@@ -330,7 +330,7 @@ Partial Public Class GeneratedScript_Pricing
             total = total + 7441
             value = total
             winPMC.SetPriceModValue("Base Price", total)
-            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78499, value, False)
+            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78499, value, False)
         End If
         If (winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""") Then
             ' Added based on base jamb 
@@ -340,7 +340,7 @@ Partial Public Class GeneratedScript_Pricing
             total = total + 7548
             value = total
             winPMC.SetPriceModValue("Base Price", total)
-            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78501, value, False)
+            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78501, value, False)
         End If
     End Sub
     ''' <summary>
@@ -358,7 +358,7 @@ Partial Public Class GeneratedScript_Pricing
             total = total + 14188
             value = total
             winPMC.SetPriceModValue("Base Price", total)
-            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78500, value, False)
+            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78500, value, False)
         End If
         If (winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""") Then
             ' Added based on base jamb 
@@ -368,7 +368,7 @@ Partial Public Class GeneratedScript_Pricing
             total = total + 14296
             value = total
             winPMC.SetPriceModValue("Base Price", total)
-            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78502, value, False)
+            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78502, value, False)
         End If
     End Sub
     ''' <summary>
@@ -435,7 +435,7 @@ Partial Public Class GeneratedScript_Pricing
             total = total + 8134
             value = total
             winPMC.SetPriceModValue("Base Price", total)
-            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78505, value, False)
+            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78505, value, False)
         End If
         If (winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""") Then
             ' Added based on base jamb 
@@ -445,7 +445,7 @@ Partial Public Class GeneratedScript_Pricing
             total = total + 8261
             value = total
             winPMC.SetPriceModValue("Base Price", total)
-            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78507, value, False)
+            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78507, value, False)
         End If
     End Sub
     ''' <summary>
@@ -463,7 +463,7 @@ Partial Public Class GeneratedScript_Pricing
             total = total + 14729
             value = total
             winPMC.SetPriceModValue("Base Price", total)
-            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78506, value, False)
+            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78506, value, False)
         End If
         If (winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") OrElse (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""") Then
             ' Added based on base jamb 
@@ -473,7 +473,7 @@ Partial Public Class GeneratedScript_Pricing
             total = total + 14857
             value = total
             winPMC.SetPriceModValue("Base Price", total)
-            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78508, value, False)
+            AddPricingHistory("Base Price", total, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78508, value, False)
         End If
     End Sub
 

@@ -18,14 +18,14 @@ Partial Public Class GeneratedScript_Pricing
             pmvOld = pmv
             ' The value is set before the history entry, so both carry the same amount.
             winPMC.SetPriceModValue("Base Price", pmv)
-            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.None, -1, "=", 80379, pmvOld, False)
+            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 80379, pmvOld, False)
         End If
         If (winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""") Then
             pmv = 0
             pmv += 9690
             pmvOld = pmv
             winPMC.SetPriceModValue("Base Price", pmv)
-            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.None, -1, "=", 80381, pmvOld, False)
+            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 80381, pmvOld, False)
         End If
     End Sub
 <WeltaRia.JitInPKCachingAttribute()> _
@@ -36,14 +36,14 @@ Partial Public Class GeneratedScript_Pricing
             pmv += 10854
             pmvOld = pmv
             winPMC.SetPriceModValue("Base Price", pmv)
-            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.None, -1, "=", 80382, pmvOld, False)
+            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 80382, pmvOld, False)
         End If
         If (winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""") Then
             pmv = 0
             pmv += 10988
             pmvOld = pmv
             winPMC.SetPriceModValue("Base Price", pmv)
-            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.None, -1, "=", 80378, pmvOld, False)
+            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 80378, pmvOld, False)
         End If
     End Sub
 <WeltaRia.JitInPKCachingAttribute()> _
@@ -115,7 +115,7 @@ Partial Public Class GeneratedScript_Pricing
             pmv += 10903
             pmvOld = pmv
             winPMC.SetPriceModValue("Base Price", pmv)
-            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.None, -1, "=", 80400, pmvOld, False)
+            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 80400, pmvOld, False)
         End If
         ' The deeper jamb group adds 134 here: 11037 against 10903.
         If (winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""") Then
@@ -123,7 +123,7 @@ Partial Public Class GeneratedScript_Pricing
             pmv += 11037
             pmvOld = pmv
             winPMC.SetPriceModValue("Base Price", pmv)
-            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.None, -1, "=", 80399, pmvOld, False)
+            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 80399, pmvOld, False)
         End If
     End Sub
 ''' <summary>
@@ -138,14 +138,14 @@ Partial Public Class GeneratedScript_Pricing
             pmv += 12348
             pmvOld = pmv
             winPMC.SetPriceModValue("Base Price", pmv)
-            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.None, -1, "=", 80397, pmvOld, False)
+            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 80397, pmvOld, False)
         End If
         If (winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""") Then
             pmv = 0
             pmv += 12483
             pmvOld = pmv
             winPMC.SetPriceModValue("Base Price", pmv)
-            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.None, -1, "=", 80396, pmvOld, False)
+            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 80396, pmvOld, False)
         End If
     End Sub
 <WeltaRia.JitInPKCachingAttribute()> _
@@ -253,7 +253,7 @@ Partial Public Class GeneratedScript_Pricing
             pmv += 5263
             pmvOld = pmv
             winPMC.SetPriceModValue("Base Price", pmv)
-            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.None, -1, "=", 78428, pmvOld, False)
+            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78428, pmvOld, False)
         End If
         ' The deeper jamb group costs more in this table: 5434 against 5263, a difference of 171.
         If (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") Then
@@ -261,7 +261,7 @@ Partial Public Class GeneratedScript_Pricing
             pmv += 5434
             pmvOld = pmv
             winPMC.SetPriceModValue("Base Price", pmv)
-            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.None, -1, "=", 78430, pmvOld, False)
+            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78430, pmvOld, False)
         End If
     End Sub
 ''' <summary>
@@ -275,14 +275,14 @@ Partial Public Class GeneratedScript_Pricing
             pmv += 9599
             pmvOld = pmv
             winPMC.SetPriceModValue("Base Price", pmv)
-            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.None, -1, "=", 78429, pmvOld, False)
+            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78429, pmvOld, False)
         End If
         If (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") Then
             pmv = 0
             pmv += 9734
             pmvOld = pmv
             winPMC.SetPriceModValue("Base Price", pmv)
-            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.None, -1, "=", 78431, pmvOld, False)
+            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78431, pmvOld, False)
         End If
     End Sub
 <WeltaRia.JitInPKCachingAttribute()> _
@@ -344,14 +344,14 @@ Partial Public Class GeneratedScript_Pricing
             pmv += 5618
             pmvOld = pmv
             winPMC.SetPriceModValue("Base Price", pmv)
-            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.None, -1, "=", 78436, pmvOld, False)
+            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78436, pmvOld, False)
         End If
         If (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") Then
             pmv = 0
             pmv += 5811
             pmvOld = pmv
             winPMC.SetPriceModValue("Base Price", pmv)
-            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.None, -1, "=", 78438, pmvOld, False)
+            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78438, pmvOld, False)
         End If
     End Sub
 ''' <summary>
@@ -366,14 +366,14 @@ Partial Public Class GeneratedScript_Pricing
             pmv += 8502
             pmvOld = pmv
             winPMC.SetPriceModValue("Base Price", pmv)
-            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.None, -1, "=", 78437, pmvOld, False)
+            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78437, pmvOld, False)
         End If
         If (winProps.QV11_Frame_BaseJambDepthAnswer = "7 1/4""" OrElse winProps.QV11_Frame_BaseJambDepthAnswer = "6 5/8""") Then
             pmv = 0
             pmv += 8695
             pmvOld = pmv
             winPMC.SetPriceModValue("Base Price", pmv)
-            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.None, -1, "=", 78439, pmvOld, False)
+            AddPricingHistory("Base Price", pmv, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78439, pmvOld, False)
         End If
     End Sub
 End Class

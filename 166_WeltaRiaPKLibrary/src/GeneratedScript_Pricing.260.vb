@@ -27,24 +27,24 @@ Partial Public Class GeneratedScript_Pricing
         If (winProps.QV17_Frame_InteriorPVCJTrim34Answer = "3 sides") Then
             ' The unit width is the dimension the table is looked up by.
             myBasePrice = winPMC.ContainingUnit.Width
-            myValue = Me.DataAccess.LookupPricingDim("Slider PVC Int J moulding 3-4 3 sides", "0", myBasePrice, 0, PricingReturnCodes.Found, m_iPriceBookID)
+            myValue = Me.DataAccess.LookupPricingDim("Slider PVC Int J moulding 3-4 3 sides", "0", myBasePrice, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             ' Overwriting the width with the result means the history line records the looked-up
             ' price as its base rather than the width.
             myBasePrice = myValue
             'Set the PriceModValue
             winPMC.SetPriceModValue("Interior PVC J Trim", myValue)
             'Pricing History Statement
-            AddPricingHistory("Interior PVC J Trim", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 77969, myBasePrice, False)
+            AddPricingHistory("Interior PVC J Trim", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 77969, myBasePrice, False)
         End If
         '4 Sides
         If (winProps.QV17_Frame_InteriorPVCJTrim34Answer = "4 Sides") Then
             myBasePrice = winPMC.ContainingUnit.Width
-            myValue = Me.DataAccess.LookupPricingDim("Slider PVC Int J moulding 3-4 4 sides", "0", myBasePrice, 0, PricingReturnCodes.Found, m_iPriceBookID)
+            myValue = Me.DataAccess.LookupPricingDim("Slider PVC Int J moulding 3-4 4 sides", "0", myBasePrice, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             myBasePrice = myValue
             'Set the PriceModValue
             winPMC.SetPriceModValue("Interior PVC J Trim", myValue)
             'Pricing History Statement
-            AddPricingHistory("Interior PVC J Trim", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 77970, myBasePrice, False)
+            AddPricingHistory("Interior PVC J Trim", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 77970, myBasePrice, False)
         End If
 
     End Sub
@@ -83,22 +83,22 @@ Partial Public Class GeneratedScript_Pricing
         ' history IDs 78165 and 78166.
         If (winProps.QV17_Frame_InteriorPVCJTrim34Answer = "3 sides") Then
             myBasePrice = winPMC.ContainingUnit.Width
-            myValue = Me.DataAccess.LookupPricingDim("Panel SL Ren S2 Interior J 3 Sd", "0", myBasePrice, 0, PricingReturnCodes.Found, m_iPriceBookID)
+            myValue = Me.DataAccess.LookupPricingDim("Panel SL Ren S2 Interior J 3 Sd", "0", myBasePrice, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             myBasePrice = myValue
             'Set the PriceModValue
             winPMC.SetPriceModValue("Interior PVC J Trim", myValue)
             'Pricing History Statement
-            AddPricingHistory("Interior PVC J Trim", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78165, myBasePrice, False)
+            AddPricingHistory("Interior PVC J Trim", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78165, myBasePrice, False)
         End If
         '4 Sides
         If (winProps.QV17_Frame_InteriorPVCJTrim34Answer = "4 Sides") Then
             myBasePrice = winPMC.ContainingUnit.Width
-            myValue = Me.DataAccess.LookupPricingDim("Panel SL Ren S2 Interior J 4 Sd", "0", myBasePrice, 0, PricingReturnCodes.Found, m_iPriceBookID)
+            myValue = Me.DataAccess.LookupPricingDim("Panel SL Ren S2 Interior J 4 Sd", "0", myBasePrice, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             myBasePrice = myValue
             'Set the PriceModValue
             winPMC.SetPriceModValue("Interior PVC J Trim", myValue)
             'Pricing History Statement
-            AddPricingHistory("Interior PVC J Trim", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78166, myBasePrice, False)
+            AddPricingHistory("Interior PVC J Trim", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78166, myBasePrice, False)
         End If
 
     End Sub
@@ -115,22 +115,22 @@ Partial Public Class GeneratedScript_Pricing
         ' Same steps again with the Wide Sash tables and history IDs 78167 and 78168.
         If (winProps.QV17_Frame_InteriorPVCJTrim34Answer = "3 sides") Then
             myBasePrice = winPMC.ContainingUnit.Width
-            myValue = Me.DataAccess.LookupPricingDim("Panel SL Wide Sash Int J 3 Sides", "0", myBasePrice, 0, PricingReturnCodes.Found, m_iPriceBookID)
+            myValue = Me.DataAccess.LookupPricingDim("Panel SL Wide Sash Int J 3 Sides", "0", myBasePrice, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             myBasePrice = myValue
             'Set the PriceModValue
             winPMC.SetPriceModValue("Interior PVC J Trim", myValue)
             'Pricing History Statement
-            AddPricingHistory("Interior PVC J Trim", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78167, myBasePrice, False)
+            AddPricingHistory("Interior PVC J Trim", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78167, myBasePrice, False)
         End If
         '4 Sides
         If (winProps.QV17_Frame_InteriorPVCJTrim34Answer = "4 Sides") Then
             myBasePrice = winPMC.ContainingUnit.Width
-            myValue = Me.DataAccess.LookupPricingDim("Panel SL Wide Sash Int J 4 Sides", "0", myBasePrice, 0, PricingReturnCodes.Found, m_iPriceBookID)
+            myValue = Me.DataAccess.LookupPricingDim("Panel SL Wide Sash Int J 4 Sides", "0", myBasePrice, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             myBasePrice = myValue
             'Set the PriceModValue
             winPMC.SetPriceModValue("Interior PVC J Trim", myValue)
             'Pricing History Statement
-            AddPricingHistory("Interior PVC J Trim", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78168, myBasePrice, False)
+            AddPricingHistory("Interior PVC J Trim", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78168, myBasePrice, False)
         End If
 
     End Sub
@@ -172,21 +172,21 @@ Partial Public Class GeneratedScript_Pricing
         ' embossed write different modifier names, "Garden Panel" and "Embossed Garden Panel".
         If (winProps.QV20_Garden_DoorModelAnswer = "Flat") AndAlso (IsVisible(winProps.Q20_Garden_DoorModel)) Then
             myBasePrice = winPMC.ContainingUnit.Width
-            myValue = Me.DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Flat dbl", "0", myBasePrice, 0, PricingReturnCodes.Found, m_iPriceBookID)
+            myValue = Me.DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Flat dbl", "0", myBasePrice, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             myBasePrice = myValue
             'Set the PriceModValue
             winPMC.SetPriceModValue("Garden Panel", myValue)
             'Pricing History Statement
-            AddPricingHistory("Garden Panel", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 79022, myBasePrice, False)
+            AddPricingHistory("Garden Panel", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79022, myBasePrice, False)
         End If
         If (winProps.QV20_Garden_DoorModelAnswer = "Embossed") AndAlso (IsVisible(winProps.Q20_Garden_DoorModel)) Then
             myBasePrice = winPMC.ContainingUnit.Width
-            myValue = Me.DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Embossed dbl", "0", myBasePrice, 0, PricingReturnCodes.Found, m_iPriceBookID)
+            myValue = Me.DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Embossed dbl", "0", myBasePrice, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             myBasePrice = myValue
             'Set the PriceModValue
             winPMC.SetPriceModValue("Embossed Garden Panel", myValue)
             'Pricing History Statement
-            AddPricingHistory("Embossed Garden Panel", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 79023, myBasePrice, False)
+            AddPricingHistory("Embossed Garden Panel", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79023, myBasePrice, False)
         End If
 
     End Sub
@@ -203,21 +203,21 @@ Partial Public Class GeneratedScript_Pricing
         ' the sliding rule.
         If (winProps.QV20_Garden_DoorModelAnswer = "Embossed") AndAlso (IsVisible(winProps.Q20_Garden_DoorModel)) Then
             myBasePrice = winPMC.ContainingUnit.Width
-            myValue = Me.DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Embossed Tripl", "0", myBasePrice, 0, PricingReturnCodes.Found, m_iPriceBookID)
+            myValue = Me.DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Embossed Tripl", "0", myBasePrice, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             myBasePrice = myValue
             'Set the PriceModValue
             winPMC.SetPriceModValue("Embossed Garden Panel", myValue)
             'Pricing History Statement
-            AddPricingHistory("Embossed Garden Panel", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 79024, myBasePrice, False)
+            AddPricingHistory("Embossed Garden Panel", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79024, myBasePrice, False)
         End If
         If (winProps.QV20_Garden_DoorModelAnswer = "Flat") AndAlso (IsVisible(winProps.Q20_Garden_DoorModel)) Then
             myBasePrice = winPMC.ContainingUnit.Width
-            myValue = Me.DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Flat tripl", "0", myBasePrice, 0, PricingReturnCodes.Found, m_iPriceBookID)
+            myValue = Me.DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Flat tripl", "0", myBasePrice, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             myBasePrice = myValue
             'Set the PriceModValue
             winPMC.SetPriceModValue("Garden Panel", myValue)
             'Pricing History Statement
-            AddPricingHistory("Garden Panel", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 79025, myBasePrice, False)
+            AddPricingHistory("Garden Panel", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79025, myBasePrice, False)
         End If
 
     End Sub
@@ -234,21 +234,21 @@ Partial Public Class GeneratedScript_Pricing
         ' differ from the other door rules.
         If (winProps.QV20_Garden_DoorModelAnswer = "Embossed") AndAlso (IsVisible(winProps.Q20_Garden_DoorModel)) Then
             myBasePrice = winPMC.ContainingUnit.Width
-            myValue = Me.DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Embossed Quad", "0", myBasePrice, 0, PricingReturnCodes.Found, m_iPriceBookID)
+            myValue = Me.DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Embossed Quad", "0", myBasePrice, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             myBasePrice = myValue
             'Set the PriceModValue
             winPMC.SetPriceModValue("Embossed Garden Panel", myValue)
             'Pricing History Statement
-            AddPricingHistory("Embossed Garden Panel", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 79026, myBasePrice, False)
+            AddPricingHistory("Embossed Garden Panel", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79026, myBasePrice, False)
         End If
         If (winProps.QV20_Garden_DoorModelAnswer = "Flat") AndAlso (IsVisible(winProps.Q20_Garden_DoorModel)) Then
             myBasePrice = winPMC.ContainingUnit.Width
-            myValue = Me.DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Flat quad", "0", myBasePrice, 0, PricingReturnCodes.Found, m_iPriceBookID)
+            myValue = Me.DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Flat quad", "0", myBasePrice, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             myBasePrice = myValue
             'Set the PriceModValue
             winPMC.SetPriceModValue("Garden Panel", myValue)
             'Pricing History Statement
-            AddPricingHistory("Garden Panel", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 79027, myBasePrice, False)
+            AddPricingHistory("Garden Panel", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79027, myBasePrice, False)
         End If
 
     End Sub
@@ -281,21 +281,21 @@ Partial Public Class GeneratedScript_Pricing
         ' 78170, so the two rules can be told apart in the history.
         If (winProps.QV20_Garden_DoorModelAnswer = "Embossed") AndAlso (IsVisible(winProps.Q20_Garden_DoorModel)) Then
             myBasePrice = winPMC.ContainingUnit.Width
-            myValue = Me.DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Embossed dbl", "0", myBasePrice, 0, PricingReturnCodes.Found, m_iPriceBookID)
+            myValue = Me.DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Embossed dbl", "0", myBasePrice, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             myBasePrice = myValue
             'Set the PriceModValue
             winPMC.SetPriceModValue("Embossed Garden Panel", myValue)
             'Pricing History Statement
-            AddPricingHistory("Embossed Garden Panel", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78169, myBasePrice, False)
+            AddPricingHistory("Embossed Garden Panel", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78169, myBasePrice, False)
         End If
         If (winProps.QV20_Garden_DoorModelAnswer = "Flat") AndAlso (IsVisible(winProps.Q20_Garden_DoorModel)) Then
             myBasePrice = winPMC.ContainingUnit.Width
-            myValue = Me.DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Flat dbl", "0", myBasePrice, 0, PricingReturnCodes.Found, m_iPriceBookID)
+            myValue = Me.DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Flat dbl", "0", myBasePrice, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             myBasePrice = myValue
             'Set the PriceModValue
             winPMC.SetPriceModValue("Garden Panel", myValue)
             'Pricing History Statement
-            AddPricingHistory("Garden Panel", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78170, myBasePrice, False)
+            AddPricingHistory("Garden Panel", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78170, myBasePrice, False)
         End If
 
     End Sub
@@ -319,7 +319,7 @@ Partial Public Class GeneratedScript_Pricing
                 'Set the PriceModValue
                 winPMC.SetPriceModValue("Mortise No Keylock", myValue)
                 'Pricing History Statement
-                AddPricingHistory("Mortise No Keylock", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 79028, myBasePrice, False)
+                AddPricingHistory("Mortise No Keylock", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79028, myBasePrice, False)
             End If
             ' This does not depend on the keyed-option block, so one unit can get both modifiers.
             ' The equality test means a mortise answer other than "Mortise Two Point" gets no
@@ -331,7 +331,7 @@ Partial Public Class GeneratedScript_Pricing
                 'Set the PriceModValue
                 winPMC.SetPriceModValue("Mortise 2 Pt", myValue)
                 'Pricing History Statement
-                AddPricingHistory("Mortise 2 Pt", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 79031, myBasePrice, False)
+                AddPricingHistory("Mortise 2 Pt", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79031, myBasePrice, False)
             End If
         End If
 
@@ -359,7 +359,7 @@ Partial Public Class GeneratedScript_Pricing
             'Set the PriceModValue
             winPMC.SetPriceModValue("Exterior Frame Extension", myValue)
             'Pricing History Statement
-            AddPricingHistory("Exterior Frame Extension", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 84359, myBasePrice, False)
+            AddPricingHistory("Exterior Frame Extension", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 84359, myBasePrice, False)
         End If
         If (winProps.iPType = ProductTypes.PatioDoorSwing) OrElse (winProps.iPType = ProductTypes.PatioDoorFrenchSwing) Then
             myBasePrice = 0
@@ -368,7 +368,7 @@ Partial Public Class GeneratedScript_Pricing
             'Set the PriceModValue
             winPMC.SetPriceModValue("Exterior Frame Extension", myValue)
             'Pricing History Statement
-            AddPricingHistory("Exterior Frame Extension", myValue, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 84361, myBasePrice, False)
+            AddPricingHistory("Exterior Frame Extension", myValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 84361, myBasePrice, False)
         End If
         'Add PVC sills in new exterior frame extension
         Dim bCondition As Boolean = (winProps.DV3_FrameHeightValue > 81.188F) AndAlso (IsVisible(winProps.D3_FrameHeightFree))
@@ -410,7 +410,7 @@ Partial Public Class GeneratedScript_Pricing
             'Set the PriceModValue
             winPMC.SetPriceModValue("Exterior Frame Extension", myBasePrice)
             'Pricing History Statement
-            AddPricingHistory("Exterior Frame Extension", myBasePrice, iUnit, -1, SubUnitTypes.NotSet, -1, "+", 84362, myValue, False)
+            AddPricingHistory("Exterior Frame Extension", myBasePrice, iUnit, -1, SubUnitTypes.NotSpecified, -1, "+", 84362, myValue, False)
         End If
 
     End Sub

@@ -23,7 +23,7 @@ Private Sub GeneratePriceMods_PB9_R77067(ByVal wsProps As WindowSetInfo_PB9, ByV
 		UnroundedAmt = myAmt
 		myAmt *= winPMC.GetPriceModValue("Base Price")
 		winPMC.SetPriceModValue("Base Price", myAmt)
-		AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.None, -1, "x", 78519, UnroundedAmt)
+		AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 78519, UnroundedAmt)
 	End If
 End Sub
 
@@ -34,7 +34,7 @@ Private Sub GeneratePriceMods_PB9_R77487(ByVal wsProps As WindowSetInfo_PB9, ByV
 		myAmt = DataAccess.LookupPricingDim("2023 2P2 Double Doors Base Price TS", "0", myAmt, 0, Nothing, m_iPriceBookID)
 		Dim UnroundedAmt = myAmt
 		winPMC.SetPriceModValue("Base Price", myAmt)
-		AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.None, -1, "=", 78523, UnroundedAmt)
+		AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78523, UnroundedAmt)
 	End If
 End Sub
 
@@ -45,7 +45,7 @@ Private Sub GeneratePriceMods_PB9_R77488(ByVal wsProps As WindowSetInfo_PB9, ByV
 		myAmt = DataAccess.LookupPricingDim("2023 2P2 Triple  Doors Base Price TS", "0", myAmt, 0, Nothing, m_iPriceBookID)
 		Dim UnroundedAmt = myAmt
 		winPMC.SetPriceModValue("Base Price", myAmt)
-		AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.None, -1, "=", 78526, UnroundedAmt)
+		AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78526, UnroundedAmt)
 	End If
 End Sub
 
@@ -58,7 +58,7 @@ Private Sub GeneratePriceMods_PB9_R77489(ByVal wsProps As WindowSetInfo_PB9, ByV
 			myAmt += 8720
 			UnroundedAmt = myAmt
 			winPMC.SetPriceModValue("Base Price", myAmt)
-			AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.None, -1, "=", 78529, UnroundedAmt)
+			AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78529, UnroundedAmt)
 		End If
 		If winProps.DV9_FrameWidthValue > 116.4375! AndAlso winProps.DV9_FrameWidthValue <= 138.4375! AndAlso IsVisible(winProps.D9_FrameWidthFree) Then 
 			Dim myAmt = 0.0!
@@ -66,7 +66,7 @@ Private Sub GeneratePriceMods_PB9_R77489(ByVal wsProps As WindowSetInfo_PB9, ByV
 			myAmt += 9263
 			UnroundedAmt = myAmt
 			winPMC.SetPriceModValue("Base Price", myAmt)
-			AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.None, -1, "=", 78530, UnroundedAmt)
+			AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78530, UnroundedAmt)
 		End If
 	End If
 End Sub
@@ -91,7 +91,7 @@ Private Sub GeneratePriceMods_PB9_R77143(ByVal wsProps As WindowSetInfo_PB9, ByV
 		myAmt = DataAccess.LookupPricingDim("2023 2P2 Double Doors Base Price TT", "0", myAmt, 0, Nothing, m_iPriceBookID)
 		Dim UnroundedAmt = myAmt
 		winPMC.SetPriceModValue("Base Price", myAmt)
-		AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.None, -1, "=", 78531, UnroundedAmt)
+		AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78531, UnroundedAmt)
 	End If
 End Sub
 
@@ -102,7 +102,7 @@ Private Sub GeneratePriceMods_PB9_R77144(ByVal wsProps As WindowSetInfo_PB9, ByV
 		myAmt = DataAccess.LookupPricingDim("2023 2P2 Triple  Doors Base Price TT", "0", myAmt, 0, Nothing, m_iPriceBookID)
 		Dim UnroundedAmt = myAmt
 		winPMC.SetPriceModValue("Base Price", myAmt)
-		AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.None, -1, "=", 78520, UnroundedAmt)
+		AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78520, UnroundedAmt)
 	End If
 End Sub
 
@@ -115,7 +115,7 @@ Private Sub GeneratePriceMods_PB9_R77145(ByVal wsProps As WindowSetInfo_PB9, ByV
 			myAmt += 9915
 			UnroundedAmt = myAmt
 			winPMC.SetPriceModValue("Base Price", myAmt)
-			AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.None, -1, "=", 78534, UnroundedAmt)
+			AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78534, UnroundedAmt)
 		End If
 		If winProps.DV9_FrameWidthValue > 116.4375! AndAlso winProps.DV9_FrameWidthValue <= 138.4375! AndAlso IsVisible(winProps.D9_FrameWidthFree) Then 
 			Dim myAmt = 0.0!
@@ -123,7 +123,7 @@ Private Sub GeneratePriceMods_PB9_R77145(ByVal wsProps As WindowSetInfo_PB9, ByV
 			myAmt += 10535
 			UnroundedAmt = myAmt
 			winPMC.SetPriceModValue("Base Price", myAmt)
-			AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.None, -1, "=", 78535, UnroundedAmt)
+			AddPricingHistory("Base Price", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78535, UnroundedAmt)
 		End If
 	End If
 End Sub
@@ -139,7 +139,7 @@ Private Sub GeneratePriceMods_PB9_R77855(ByVal wsProps As WindowSetInfo_PB9, ByV
 		myAmt = DataAccess.LookupPricingDim("Slider 2plus2 Glass Option LowE Argon", "0", myAmt, 0, Nothing, m_iPriceBookID)
 		Dim UnroundedAmt = myAmt
 		winPMC.SetPriceModValue("Low E Argon Glass", myAmt)
-		AddPricingHistory("Low E Argon Glass", myAmt, iUnit, -1, SubUnitTypes.None, -1, "=", 79042, UnroundedAmt)
+		AddPricingHistory("Low E Argon Glass", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79042, UnroundedAmt)
 	End If
 	If Not String.IsNullOrEmpty(winProps.QV8_Glass_InteriorPanelGlassTypeAnswer) AndAlso _
 		winProps.QV8_Glass_InteriorPanelGlassTypeAnswer.IndexOf("Low-E", StringComparison.InvariantCultureIgnoreCase) >= 0 AndAlso _
@@ -151,7 +151,7 @@ Private Sub GeneratePriceMods_PB9_R77855(ByVal wsProps As WindowSetInfo_PB9, ByV
 		Dim UnroundedAmt = myAmt
 		myAmt += winPMC.GetPriceModValue("Low E Argon Glass")
 		winPMC.SetPriceModValue("Low E Argon Glass", myAmt)
-		AddPricingHistory("Low E Argon Glass", myAmt, iUnit, -1, SubUnitTypes.None, -1, "+", 79043, UnroundedAmt)
+		AddPricingHistory("Low E Argon Glass", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "+", 79043, UnroundedAmt)
 	End If
 End Sub
 
@@ -166,7 +166,7 @@ Private Sub GeneratePriceMods_PB9_R77856(ByVal wsProps As WindowSetInfo_PB9, ByV
 		myAmt = DataAccess.LookupPricingDim("Slider 2plus2 Glass Option LowE Argon Quad", "0", myAmt, 0, Nothing, m_iPriceBookID)
 		Dim UnroundedAmt = myAmt
 		winPMC.SetPriceModValue("Low E Argon Glass", myAmt)
-		AddPricingHistory("Low E Argon Glass", myAmt, iUnit, -1, SubUnitTypes.None, -1, "=", 79040, UnroundedAmt)
+		AddPricingHistory("Low E Argon Glass", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79040, UnroundedAmt)
 	End If
 	If Not String.IsNullOrEmpty(winProps.QV8_Glass_InteriorPanelGlassTypeAnswer) AndAlso _
 		winProps.QV8_Glass_InteriorPanelGlassTypeAnswer.IndexOf("Low-E", StringComparison.InvariantCultureIgnoreCase) >= 0 AndAlso _
@@ -178,7 +178,7 @@ Private Sub GeneratePriceMods_PB9_R77856(ByVal wsProps As WindowSetInfo_PB9, ByV
 		Dim UnroundedAmt = myAmt
 		myAmt += winPMC.GetPriceModValue("Low E Argon Glass")
 		winPMC.SetPriceModValue("Low E Argon Glass", myAmt)
-		AddPricingHistory("Low E Argon Glass", myAmt, iUnit, -1, SubUnitTypes.None, -1, "+", 79041, UnroundedAmt)
+		AddPricingHistory("Low E Argon Glass", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "+", 79041, UnroundedAmt)
 	End If
 End Sub
 
@@ -191,7 +191,7 @@ Private Sub GeneratePriceMods_PB9_R77857(ByVal wsProps As WindowSetInfo_PB9, ByV
 		myAmt = DataAccess.LookupPricingDim("Slider 2plus2 Glass Option Bronze or grey", "0", myAmt, 0, Nothing, m_iPriceBookID)
 		Dim UnroundedAmt = myAmt
 		winPMC.SetPriceModValue("Bronze Glass", myAmt)
-		AddPricingHistory("Bronze Glass", myAmt, iUnit, -1, SubUnitTypes.None, -1, "=", 79048, UnroundedAmt)
+		AddPricingHistory("Bronze Glass", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79048, UnroundedAmt)
 	End If
 	If Not String.IsNullOrEmpty(winProps.QV7_Glass_ExteriorPanelGlassTypeAnswer) AndAlso _
 		winProps.QV7_Glass_ExteriorPanelGlassTypeAnswer.IndexOf("Grey", StringComparison.InvariantCultureIgnoreCase) >= 0 AndAlso _
@@ -200,7 +200,7 @@ Private Sub GeneratePriceMods_PB9_R77857(ByVal wsProps As WindowSetInfo_PB9, ByV
 		myAmt = DataAccess.LookupPricingDim("Slider 2plus2 Glass Option Bronze or grey", "0", myAmt, 0, Nothing, m_iPriceBookID)
 		Dim UnroundedAmt = myAmt
 		winPMC.SetPriceModValue("Grey Glass", myAmt)
-		AddPricingHistory("Grey Glass", myAmt, iUnit, -1, SubUnitTypes.None, -1, "=", 79049, UnroundedAmt)
+		AddPricingHistory("Grey Glass", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79049, UnroundedAmt)
 	End If
 	If Not String.IsNullOrEmpty(winProps.QV8_Glass_InteriorPanelGlassTypeAnswer) AndAlso _
 		winProps.QV8_Glass_InteriorPanelGlassTypeAnswer.IndexOf("Bronze", StringComparison.InvariantCultureIgnoreCase) >= 0 AndAlso _
@@ -210,7 +210,7 @@ Private Sub GeneratePriceMods_PB9_R77857(ByVal wsProps As WindowSetInfo_PB9, ByV
 		Dim UnroundedAmt = myAmt
 		myAmt += winPMC.GetPriceModValue("Bronze Glass")
 		winPMC.SetPriceModValue("Bronze Glass", myAmt)
-		AddPricingHistory("Bronze Glass", myAmt, iUnit, -1, SubUnitTypes.None, -1, "+", 79050, UnroundedAmt)
+		AddPricingHistory("Bronze Glass", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "+", 79050, UnroundedAmt)
 	End If
 	If Not String.IsNullOrEmpty(winProps.QV8_Glass_InteriorPanelGlassTypeAnswer) AndAlso _
 		winProps.QV8_Glass_InteriorPanelGlassTypeAnswer.IndexOf("Grey", StringComparison.InvariantCultureIgnoreCase) >= 0 AndAlso _
@@ -220,7 +220,7 @@ Private Sub GeneratePriceMods_PB9_R77857(ByVal wsProps As WindowSetInfo_PB9, ByV
 		Dim UnroundedAmt = myAmt
 		myAmt += winPMC.GetPriceModValue("Grey Glass")
 		winPMC.SetPriceModValue("Grey Glass", myAmt)
-		AddPricingHistory("Grey Glass", myAmt, iUnit, -1, SubUnitTypes.None, -1, "+", 79051, UnroundedAmt)
+		AddPricingHistory("Grey Glass", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "+", 79051, UnroundedAmt)
 	End If
 End Sub
 
@@ -233,7 +233,7 @@ Private Sub GeneratePriceMods_PB9_R77858(ByVal wsProps As WindowSetInfo_PB9, ByV
 		myAmt = DataAccess.LookupPricingDim("Slider 2plus2 Glass Option Bronze or grey Quad", "0", myAmt, 0, Nothing, m_iPriceBookID)
 		Dim UnroundedAmt = myAmt
 		winPMC.SetPriceModValue("Bronze Glass", myAmt)
-		AddPricingHistory("Bronze Glass", myAmt, iUnit, -1, SubUnitTypes.None, -1, "=", 79044, UnroundedAmt)
+		AddPricingHistory("Bronze Glass", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79044, UnroundedAmt)
 	End If
 	If Not String.IsNullOrEmpty(winProps.QV7_Glass_ExteriorPanelGlassTypeAnswer) AndAlso _
 		winProps.QV7_Glass_ExteriorPanelGlassTypeAnswer.IndexOf("Grey", StringComparison.InvariantCultureIgnoreCase) >= 0 AndAlso _
@@ -242,7 +242,7 @@ Private Sub GeneratePriceMods_PB9_R77858(ByVal wsProps As WindowSetInfo_PB9, ByV
 		myAmt = DataAccess.LookupPricingDim("Slider 2plus2 Glass Option Bronze or grey Quad", "0", myAmt, 0, Nothing, m_iPriceBookID)
 		Dim UnroundedAmt = myAmt
 		winPMC.SetPriceModValue("Grey Glass", myAmt)
-		AddPricingHistory("Grey Glass", myAmt, iUnit, -1, SubUnitTypes.None, -1, "=", 79045, UnroundedAmt)
+		AddPricingHistory("Grey Glass", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79045, UnroundedAmt)
 	End If
 	If Not String.IsNullOrEmpty(winProps.QV8_Glass_InteriorPanelGlassTypeAnswer) AndAlso _
 		winProps.QV8_Glass_InteriorPanelGlassTypeAnswer.IndexOf("Bronze", StringComparison.InvariantCultureIgnoreCase) >= 0 AndAlso _
@@ -252,7 +252,7 @@ Private Sub GeneratePriceMods_PB9_R77858(ByVal wsProps As WindowSetInfo_PB9, ByV
 		Dim UnroundedAmt = myAmt
 		myAmt += winPMC.GetPriceModValue("Bronze Glass")
 		winPMC.SetPriceModValue("Bronze Glass", myAmt)
-		AddPricingHistory("Bronze Glass", myAmt, iUnit, -1, SubUnitTypes.None, -1, "+", 79046, UnroundedAmt)
+		AddPricingHistory("Bronze Glass", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "+", 79046, UnroundedAmt)
 	End If
 	If Not String.IsNullOrEmpty(winProps.QV8_Glass_InteriorPanelGlassTypeAnswer) AndAlso _
 		winProps.QV8_Glass_InteriorPanelGlassTypeAnswer.IndexOf("Grey", StringComparison.InvariantCultureIgnoreCase) >= 0 AndAlso _
@@ -262,7 +262,7 @@ Private Sub GeneratePriceMods_PB9_R77858(ByVal wsProps As WindowSetInfo_PB9, ByV
 		Dim UnroundedAmt = myAmt
 		myAmt += winPMC.GetPriceModValue("Grey Glass")
 		winPMC.SetPriceModValue("Grey Glass", myAmt)
-		AddPricingHistory("Grey Glass", myAmt, iUnit, -1, SubUnitTypes.None, -1, "+", 79047, UnroundedAmt)
+		AddPricingHistory("Grey Glass", myAmt, iUnit, -1, SubUnitTypes.NotSpecified, -1, "+", 79047, UnroundedAmt)
 	End If
 End Sub
 

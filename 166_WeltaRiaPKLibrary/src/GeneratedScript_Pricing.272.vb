@@ -31,7 +31,7 @@ Partial Public Class GeneratedScript_Pricing
             fDelta = 0
             MyNewPriceModValue = fDelta
             winPMC.SetPriceModValue("Nail Fin", fDelta)
-            AddPricingHistory("Nail Fin", fDelta, iUnit, -1, SubUnitTypes.None, -1, "=", 78092, MyNewPriceModValue, False)
+            AddPricingHistory("Nail Fin", fDelta, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78092, MyNewPriceModValue, False)
         End If
 
         ' Security Bar is always forced to 0 as well, with its own history entry.
@@ -40,7 +40,7 @@ Partial Public Class GeneratedScript_Pricing
             fDelta = 0
             MyNewPriceModValue = fDelta
             winPMC.SetPriceModValue("Security Bar", fDelta)
-            AddPricingHistory("Security Bar", fDelta, iUnit, -1, SubUnitTypes.None, -1, "=", 78093, MyNewPriceModValue, False)
+            AddPricingHistory("Security Bar", fDelta, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78093, MyNewPriceModValue, False)
         End If
 
         If CBool(True) Then
@@ -53,7 +53,7 @@ Partial Public Class GeneratedScript_Pricing
             MyNewPriceModValue = fDelta
             fDelta += winPMC.GetPriceModValue("Base Price")
             winPMC.SetPriceModValue("Base Price", fDelta)
-            AddPricingHistory("Base Price", fDelta, iUnit, -1, SubUnitTypes.None, -1, "+", 78094, MyNewPriceModValue, False)
+            AddPricingHistory("Base Price", fDelta, iUnit, -1, SubUnitTypes.NotSpecified, -1, "+", 78094, MyNewPriceModValue, False)
         End If
 
         ' Width bands are (up to 59.375] and (59.375, 70.375]. The two blocks of each pair
@@ -69,7 +69,7 @@ Partial Public Class GeneratedScript_Pricing
             ' "=" replaces the mod's current value instead of adding to it. Running this
             ' method twice gives the same garden panel price, unlike Base Price.
             winPMC.SetPriceModValue("Embossed Garden Panel", fDelta)
-            AddPricingHistory("Embossed Garden Panel", fDelta, iUnit, -1, SubUnitTypes.None, -1, "=", 78099, MyNewPriceModValue, False)
+            AddPricingHistory("Embossed Garden Panel", fDelta, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78099, MyNewPriceModValue, False)
         End If
 
         If CBool((winProps.DV9_FrameWidthValue > 59.375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.DV9_FrameWidthValue <= 70.375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.QV20_Garden_DoorModelAnswer = "Embossed") AndAlso (IsVisible(winProps.Q20_Garden_DoorModel))) Then
@@ -78,7 +78,7 @@ Partial Public Class GeneratedScript_Pricing
             fDelta += 446
             MyNewPriceModValue = fDelta
             winPMC.SetPriceModValue("Embossed Garden Panel", fDelta)
-            AddPricingHistory("Embossed Garden Panel", fDelta, iUnit, -1, SubUnitTypes.None, -1, "=", 78100, MyNewPriceModValue, False)
+            AddPricingHistory("Embossed Garden Panel", fDelta, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78100, MyNewPriceModValue, False)
         End If
 
         If CBool((winProps.DV9_FrameWidthValue <= 59.375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.QV20_Garden_DoorModelAnswer = "Flat") AndAlso (IsVisible(winProps.Q20_Garden_DoorModel))) Then
@@ -87,7 +87,7 @@ Partial Public Class GeneratedScript_Pricing
             fDelta += 353
             MyNewPriceModValue = fDelta
             winPMC.SetPriceModValue("Garden Panel", fDelta)
-            AddPricingHistory("Garden Panel", fDelta, iUnit, -1, SubUnitTypes.None, -1, "=", 78101, MyNewPriceModValue, False)
+            AddPricingHistory("Garden Panel", fDelta, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78101, MyNewPriceModValue, False)
         End If
 
         If CBool((winProps.DV9_FrameWidthValue > 59.375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.DV9_FrameWidthValue <= 70.375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.QV20_Garden_DoorModelAnswer = "Flat") AndAlso (IsVisible(winProps.Q20_Garden_DoorModel))) Then
@@ -96,7 +96,7 @@ Partial Public Class GeneratedScript_Pricing
             fDelta += 382
             MyNewPriceModValue = fDelta
             winPMC.SetPriceModValue("Garden Panel", fDelta)
-            AddPricingHistory("Garden Panel", fDelta, iUnit, -1, SubUnitTypes.None, -1, "=", 78102, MyNewPriceModValue, False)
+            AddPricingHistory("Garden Panel", fDelta, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78102, MyNewPriceModValue, False)
         End If
 
         ' The null or empty check comes before IndexOf, so a missing answer fails the test
@@ -108,7 +108,7 @@ Partial Public Class GeneratedScript_Pricing
             fDelta += 191
             MyNewPriceModValue = fDelta
             winPMC.SetPriceModValue("Low E Argon Glass", fDelta)
-            AddPricingHistory("Low E Argon Glass", fDelta, iUnit, -1, SubUnitTypes.None, -1, "=", 78103, MyNewPriceModValue, False)
+            AddPricingHistory("Low E Argon Glass", fDelta, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78103, MyNewPriceModValue, False)
         End If
 
         If CBool((winProps.DV9_FrameWidthValue > 59.375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.DV9_FrameWidthValue <= 70.375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)) AndAlso Not (String.IsNullOrEmpty(winProps.QV2_Glass_GlassTypeAnswer) OrElse winProps.QV2_Glass_GlassTypeAnswer.IndexOf("Low-E", StringComparison.InvariantCultureIgnoreCase) < 0) AndAlso (IsVisible(winProps.Q2_Glass_GlassType)) AndAlso (winProps.QV2_Glass_GlassTypeAnswer <> "V-Groove, Low-E/Argon") AndAlso (IsVisible(winProps.Q2_Glass_GlassType))) Then
@@ -117,7 +117,7 @@ Partial Public Class GeneratedScript_Pricing
             fDelta += 230
             MyNewPriceModValue = fDelta
             winPMC.SetPriceModValue("Low E Argon Glass", fDelta)
-            AddPricingHistory("Low E Argon Glass", fDelta, iUnit, -1, SubUnitTypes.None, -1, "=", 78104, MyNewPriceModValue, False)
+            AddPricingHistory("Low E Argon Glass", fDelta, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78104, MyNewPriceModValue, False)
         End If
 
         ' The three brickmould answers must match exactly, including the trailing inch mark
@@ -129,7 +129,7 @@ Partial Public Class GeneratedScript_Pricing
             fDelta += 152
             MyNewPriceModValue = fDelta
             winPMC.SetPriceModValue("Brickmould", fDelta)
-            AddPricingHistory("Brickmould", fDelta, iUnit, -1, SubUnitTypes.None, -1, "=", 78105, MyNewPriceModValue, False)
+            AddPricingHistory("Brickmould", fDelta, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78105, MyNewPriceModValue, False)
         End If
 
         If CBool(((winProps.DV9_FrameWidthValue > 59.375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.DV9_FrameWidthValue <= 70.375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.QV27_Frame_BrickmouldorNailFinAnswer = "PVC Brickmould w/Nail Fin, Ext Sill 1 1/4""") AndAlso (IsVisible(winProps.Q27_Frame_BrickmouldorNailFin))) OrElse ((winProps.DV9_FrameWidthValue > 59.375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.DV9_FrameWidthValue <= 70.375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.QV27_Frame_BrickmouldorNailFinAnswer = "PVC Brickmould w/ J-Trim, Ext Sill 1 1/4""") AndAlso (IsVisible(winProps.Q27_Frame_BrickmouldorNailFin))) OrElse ((winProps.DV9_FrameWidthValue > 59.375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.DV9_FrameWidthValue <= 70.375) AndAlso (IsVisible(winProps.D9_FrameWidthFree)) AndAlso (winProps.QV27_Frame_BrickmouldorNailFinAnswer = "PVC Brickmould, Ext Sill 1 1/4""") AndAlso (IsVisible(winProps.Q27_Frame_BrickmouldorNailFin)))) Then
@@ -138,7 +138,7 @@ Partial Public Class GeneratedScript_Pricing
             fDelta += 162
             MyNewPriceModValue = fDelta
             winPMC.SetPriceModValue("Brickmould", fDelta)
-            AddPricingHistory("Brickmould", fDelta, iUnit, -1, SubUnitTypes.None, -1, "=", 78106, MyNewPriceModValue, False)
+            AddPricingHistory("Brickmould", fDelta, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78106, MyNewPriceModValue, False)
         End If
 
         ' Grille pricing applies when the frame width is in the band, the (iGAI, iGPI) pair is
@@ -194,7 +194,7 @@ Partial Public Class GeneratedScript_Pricing
             fDelta += 191
             MyNewPriceModValue = fDelta
             winPMC.SetPriceModValue("Grille Price", fDelta)
-            AddPricingHistory("Grille Price", fDelta, iUnit, -1, SubUnitTypes.None, -1, "=", 78107, MyNewPriceModValue, False)
+            AddPricingHistory("Grille Price", fDelta, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78107, MyNewPriceModValue, False)
         End If
 
         ' This group is the upper width band for iGAI 1 and 2 with iGPI 1 or 2, all priced at
@@ -243,7 +243,7 @@ Partial Public Class GeneratedScript_Pricing
             fDelta += 230
             MyNewPriceModValue = fDelta
             winPMC.SetPriceModValue("Grille Price", fDelta)
-            AddPricingHistory("Grille Price", fDelta, iUnit, -1, SubUnitTypes.None, -1, "=", 78108, MyNewPriceModValue, False)
+            AddPricingHistory("Grille Price", fDelta, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78108, MyNewPriceModValue, False)
         End If
 
         ' For iGAI 3 in the lower band, only iGPI 1 or 2 qualify, priced at 370.
@@ -271,7 +271,7 @@ Partial Public Class GeneratedScript_Pricing
             fDelta += 370
             MyNewPriceModValue = fDelta
             winPMC.SetPriceModValue("Grille Price", fDelta)
-            AddPricingHistory("Grille Price", fDelta, iUnit, -1, SubUnitTypes.None, -1, "=", 78109, MyNewPriceModValue, False)
+            AddPricingHistory("Grille Price", fDelta, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78109, MyNewPriceModValue, False)
         End If
 
         ' For iGAI 3 in the upper band, only iGPI 1 qualifies, priced at 439. There is no iGPI
@@ -290,7 +290,7 @@ Partial Public Class GeneratedScript_Pricing
             fDelta += 439
             MyNewPriceModValue = fDelta
             winPMC.SetPriceModValue("Grille Price", fDelta)
-            AddPricingHistory("Grille Price", fDelta, iUnit, -1, SubUnitTypes.None, -1, "=", 78110, MyNewPriceModValue, False)
+            AddPricingHistory("Grille Price", fDelta, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78110, MyNewPriceModValue, False)
         End If
 
         ' iGAI 4 is priced only for widths above 0 up to 59.375 with iGPI 1, at 480. The upper
@@ -309,7 +309,7 @@ Partial Public Class GeneratedScript_Pricing
             fDelta += 480
             MyNewPriceModValue = fDelta
             winPMC.SetPriceModValue("Grille Price", fDelta)
-            AddPricingHistory("Grille Price", fDelta, iUnit, -1, SubUnitTypes.None, -1, "=", 78111, MyNewPriceModValue, False)
+            AddPricingHistory("Grille Price", fDelta, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78111, MyNewPriceModValue, False)
         End If
 
     End Sub

@@ -14,14 +14,14 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Base Price", fPrice)
             ' Each branch passes its own distinct number to the history. Keep them unique when
             ' copying a branch.
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78931, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78931, fOrigPrice, False)
         End If
         If winProps.DV3_FrameHeightValue <= 81 AndAlso IsVisible(winProps.D3_FrameHeightFree) Then
             Dim fPrice As Single = 0.0#
             fPrice += 7561
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78932, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78932, fOrigPrice, False)
         End If
 
     End Sub
@@ -32,14 +32,14 @@ Partial Public Class GeneratedScript_Pricing
             fPrice += 12061
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78937, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78937, fOrigPrice, False)
         End If
         If winProps.DV3_FrameHeightValue <= 81 AndAlso IsVisible(winProps.D3_FrameHeightFree) Then
             Dim fPrice As Single = 0.0#
             fPrice += 6813
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78938, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78938, fOrigPrice, False)
         End If
 
     End Sub
@@ -92,14 +92,14 @@ Partial Public Class GeneratedScript_Pricing
             fPrice += 10790
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 79052, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 79052, fOrigPrice, False)
         End If
         If winProps.DV3_FrameHeightValue <= 81 AndAlso IsVisible(winProps.D3_FrameHeightFree) Then
             Dim fPrice As Single = 0.0#
             fPrice += 6086
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 79053, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 79053, fOrigPrice, False)
         End If
 
     End Sub
@@ -110,14 +110,14 @@ Partial Public Class GeneratedScript_Pricing
             fPrice += 13794
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 79060, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 79060, fOrigPrice, False)
         End If
         If winProps.DV3_FrameHeightValue <= 81 AndAlso IsVisible(winProps.D3_FrameHeightFree) Then
             Dim fPrice As Single = 0.0#
             fPrice += 7424
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 79061, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 79061, fOrigPrice, False)
         End If
 
     End Sub
@@ -130,14 +130,14 @@ Partial Public Class GeneratedScript_Pricing
             fPrice += 6689
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 79056, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 79056, fOrigPrice, False)
         End If
         If winProps.DV3_FrameHeightValue > 81 AndAlso IsVisible(winProps.D3_FrameHeightFree) Then
             Dim fPrice As Single = 0.0#
             fPrice += 11846
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 79057, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 79057, fOrigPrice, False)
         End If
 
     End Sub
@@ -168,14 +168,14 @@ Partial Public Class GeneratedScript_Pricing
             fPrice += 6370
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 79054, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 79054, fOrigPrice, False)
         End If
         If winProps.DV3_FrameHeightValue > 81 AndAlso IsVisible(winProps.D3_FrameHeightFree) Then
             Dim fPrice As Single = 0.0#
             fPrice += 11287
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 79055, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 79055, fOrigPrice, False)
         End If
 
     End Sub
@@ -186,14 +186,14 @@ Partial Public Class GeneratedScript_Pricing
             fPrice += 7737
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 79062, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 79062, fOrigPrice, False)
         End If
         If winProps.DV3_FrameHeightValue > 81 AndAlso IsVisible(winProps.D3_FrameHeightFree) Then
             Dim fPrice As Single = 0.0#
             fPrice += 13681
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 79063, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 79063, fOrigPrice, False)
         End If
 
     End Sub
@@ -204,14 +204,14 @@ Partial Public Class GeneratedScript_Pricing
             fPrice += 6970
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 79058, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 79058, fOrigPrice, False)
         End If
         If winProps.DV3_FrameHeightValue > 81 AndAlso IsVisible(winProps.D3_FrameHeightFree) Then
             Dim fPrice As Single = 0.0#
             fPrice += 12338
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 79059, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 79059, fOrigPrice, False)
         End If
 
     End Sub
@@ -247,7 +247,7 @@ Partial Public Class GeneratedScript_Pricing
             ' example, 0.95F x 13794 gives 13104.3.
             fPrice *= winPMC.GetPriceModValue("Base Price")
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "x", 78876, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "x", 78876, fOrigPrice, False)
         End If
 
         ' This block always runs, for every unit, even when no branch above set Base Price. It
@@ -261,7 +261,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim fOrigPrice As Single = fPrice
             fPrice += winPMC.GetPriceModValue("Base Price")
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "+", 78877, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "+", 78877, fOrigPrice, False)
         End If
 
     End Sub
@@ -293,21 +293,21 @@ Partial Public Class GeneratedScript_Pricing
             fPrice += 4983
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78878, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78878, fOrigPrice, False)
         End If
         If winProps.DV9_FrameWidthValue > 59.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
             Dim fPrice As Single = 0.0#
             fPrice += 5454
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78879, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78879, fOrigPrice, False)
         End If
         If winProps.DV9_FrameWidthValue > 70.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 83.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
             Dim fPrice As Single = 0.0#
             fPrice += 6473
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78880, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78880, fOrigPrice, False)
         End If
 
     End Sub
@@ -320,21 +320,21 @@ Partial Public Class GeneratedScript_Pricing
             fPrice += 8163
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78881, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78881, fOrigPrice, False)
         End If
         If winProps.DV9_FrameWidthValue > 91.625 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 102.625 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
             Dim fPrice As Single = 0.0#
             fPrice += 8766
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78882, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78882, fOrigPrice, False)
         End If
         If winProps.DV9_FrameWidthValue > 102.625 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 122.125 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
             Dim fPrice As Single = 0.0#
             fPrice += 9869
             Dim fOrigPrice As Single = fPrice
             winPMC.SetPriceModValue("Base Price", fPrice)
-            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 78883, fOrigPrice, False)
+            AddPricingHistory("Base Price", fPrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 78883, fOrigPrice, False)
         End If
 
     End Sub

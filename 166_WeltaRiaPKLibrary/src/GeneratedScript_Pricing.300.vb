@@ -204,7 +204,7 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Interior Capping", sglTempVar)
             ' The "=" operator and the equal current and previous values record this as a plain
             ' assignment. The rule number passed here is the one the history will show.
-            Me.AddPricingHistory("Interior Capping", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78338, sglPrevValue, False)
+            Me.AddPricingHistory("Interior Capping", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78338, sglPrevValue, False)
 
         End If
         '<rule displayorder="2" id="78339" type="individual">
@@ -270,7 +270,7 @@ Partial Public Class GeneratedScript_Pricing
             ' supplies for "Interior Capping".
             winPMC.SetPriceModValue("Interior Capping", sglTempVar)
             ' The rule number here ties this history entry to the 0 to 9.75 jamb rule.
-            Me.AddPricingHistory("Interior Capping", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78339, sglPrevValue, False)
+            Me.AddPricingHistory("Interior Capping", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78339, sglPrevValue, False)
 
         End If
         '<rule displayorder="3" id="78340" type="individual">
@@ -324,7 +324,7 @@ Partial Public Class GeneratedScript_Pricing
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Interior Capping 10-13", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
             winPMC.SetPriceModValue("Interior Capping", sglTempVar)
-            Me.AddPricingHistory("Interior Capping", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78340, sglPrevValue, False)
+            Me.AddPricingHistory("Interior Capping", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78340, sglPrevValue, False)
 
         End If
     End Sub
@@ -357,7 +357,7 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Bronze Glass", sglTempVar)
             ' The history records rule 78303 for this fixed assignment, with the same value as
             ' both current and previous.
-            Me.AddPricingHistory("Bronze Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78303, sglPrevValue, False)
+            Me.AddPricingHistory("Bronze Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78303, sglPrevValue, False)
 
         End If
         '<rule displayorder="0" id="78304" type="individual">
@@ -404,7 +404,7 @@ Partial Public Class GeneratedScript_Pricing
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Bronze Grey", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
             winPMC.SetPriceModValue("Bronze Glass", sglTempVar)
-            Me.AddPricingHistory("Bronze Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78304, sglPrevValue, False)
+            Me.AddPricingHistory("Bronze Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78304, sglPrevValue, False)
 
         End If
         '<rule displayorder="1" id="78305" type="individual">
@@ -447,7 +447,7 @@ Partial Public Class GeneratedScript_Pricing
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Bronze Grey H12", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
             winPMC.SetPriceModValue("Bronze Glass", sglTempVar)
-            Me.AddPricingHistory("Bronze Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78305, sglPrevValue, False)
+            Me.AddPricingHistory("Bronze Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78305, sglPrevValue, False)
 
         End If
         '<rule displayorder="2" id="78306" type="individual">
@@ -487,7 +487,7 @@ Partial Public Class GeneratedScript_Pricing
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Bronze Grey H20", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
             winPMC.SetPriceModValue("Bronze Glass", sglTempVar)
-            Me.AddPricingHistory("Bronze Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78306, sglPrevValue, False)
+            Me.AddPricingHistory("Bronze Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78306, sglPrevValue, False)
 
         End If
         '<rule displayorder="3" id="78307" type="individual">
@@ -527,7 +527,7 @@ Partial Public Class GeneratedScript_Pricing
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Bronze Grey H28", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
             winPMC.SetPriceModValue("Bronze Glass", sglTempVar)
-            Me.AddPricingHistory("Bronze Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78307, sglPrevValue, False)
+            Me.AddPricingHistory("Bronze Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78307, sglPrevValue, False)
 
         End If
     End Sub
@@ -554,7 +554,7 @@ Partial Public Class GeneratedScript_Pricing
             ' Set before the height-band lookups, which call SetPriceModValue for "Low E Argon
             ' Glass" after this.
             winPMC.SetPriceModValue("Low E Argon Glass", sglTempVar)
-            Me.AddPricingHistory("Low E Argon Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78308, sglPrevValue, False)
+            Me.AddPricingHistory("Low E Argon Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78308, sglPrevValue, False)
 
         End If
         '<rule displayorder="4" id="78309" type="individual">
@@ -596,7 +596,7 @@ Partial Public Class GeneratedScript_Pricing
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect LowE", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
             winPMC.SetPriceModValue("Low E Argon Glass", sglTempVar)
-            Me.AddPricingHistory("Low E Argon Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78309, sglPrevValue, False)
+            Me.AddPricingHistory("Low E Argon Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78309, sglPrevValue, False)
 
         End If
         '<rule displayorder="5" id="78310" type="individual">
@@ -636,7 +636,7 @@ Partial Public Class GeneratedScript_Pricing
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect LowE H12", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
             winPMC.SetPriceModValue("Low E Argon Glass", sglTempVar)
-            Me.AddPricingHistory("Low E Argon Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78310, sglPrevValue, False)
+            Me.AddPricingHistory("Low E Argon Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78310, sglPrevValue, False)
 
         End If
         '<rule displayorder="6" id="78311" type="individual">
@@ -676,7 +676,7 @@ Partial Public Class GeneratedScript_Pricing
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect LowE H20", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
             winPMC.SetPriceModValue("Low E Argon Glass", sglTempVar)
-            Me.AddPricingHistory("Low E Argon Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78311, sglPrevValue, False)
+            Me.AddPricingHistory("Low E Argon Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78311, sglPrevValue, False)
 
         End If
         '<rule displayorder="7" id="78312" type="individual">
@@ -716,7 +716,7 @@ Partial Public Class GeneratedScript_Pricing
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect LowE H28", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
             winPMC.SetPriceModValue("Low E Argon Glass", sglTempVar)
-            Me.AddPricingHistory("Low E Argon Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78312, sglPrevValue, False)
+            Me.AddPricingHistory("Low E Argon Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78312, sglPrevValue, False)
 
         End If
     End Sub
@@ -743,7 +743,7 @@ Partial Public Class GeneratedScript_Pricing
             sglPrevValue = sglTempVar
             ' Set first, so any matching height band's call for "Grey Glass" comes after this one.
             winPMC.SetPriceModValue("Grey Glass", sglTempVar)
-            Me.AddPricingHistory("Grey Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78313, sglPrevValue, False)
+            Me.AddPricingHistory("Grey Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78313, sglPrevValue, False)
 
         End If
         '<rule displayorder="8" id="78314" type="individual">
@@ -785,7 +785,7 @@ Partial Public Class GeneratedScript_Pricing
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Bronze Grey", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
             winPMC.SetPriceModValue("Grey Glass", sglTempVar)
-            Me.AddPricingHistory("Grey Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78314, sglPrevValue, False)
+            Me.AddPricingHistory("Grey Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78314, sglPrevValue, False)
 
         End If
         '<rule displayorder="9" id="78315" type="individual">
@@ -824,7 +824,7 @@ Partial Public Class GeneratedScript_Pricing
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Bronze Grey H12", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
             winPMC.SetPriceModValue("Grey Glass", sglTempVar)
-            Me.AddPricingHistory("Grey Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78315, sglPrevValue, False)
+            Me.AddPricingHistory("Grey Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78315, sglPrevValue, False)
 
         End If
         '<rule displayorder="10" id="78316" type="individual">
@@ -863,7 +863,7 @@ Partial Public Class GeneratedScript_Pricing
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Bronze Grey H20", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
             winPMC.SetPriceModValue("Grey Glass", sglTempVar)
-            Me.AddPricingHistory("Grey Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78316, sglPrevValue, False)
+            Me.AddPricingHistory("Grey Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78316, sglPrevValue, False)
 
         End If
         '<rule displayorder="11" id="78317" type="individual">
@@ -902,7 +902,7 @@ Partial Public Class GeneratedScript_Pricing
             sglTempVar = Me.DataAccess.LookupPricingDim("Transom Rect Bronze Grey H28", "0", sglTempVar, 0, Nothing, m_iPriceBookID)
             sglPrevValue = sglTempVar
             winPMC.SetPriceModValue("Grey Glass", sglTempVar)
-            Me.AddPricingHistory("Grey Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78317, sglPrevValue, False)
+            Me.AddPricingHistory("Grey Glass", sglTempVar, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78317, sglPrevValue, False)
 
         End If
     End Sub

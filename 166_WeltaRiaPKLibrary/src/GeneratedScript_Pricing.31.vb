@@ -52,7 +52,7 @@ Partial Public Class GeneratedScript_Pricing
             ' This "=" replaces any earlier Hinge Price, and the door type multipliers below
             ' scale the value set here.
             winPMC.SetPriceModValue("Hinge Price", fValue)
-            AddPricingHistory("Hinge Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 56374, fAmount, False)
+            AddPricingHistory("Hinge Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 56374, fAmount, False)
         End If
 
         ' The French door, fixed French door and passage door tests form one OR chain. Each
@@ -97,7 +97,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue *= winPMC.GetPriceModValue("Hinge Price")
 
             winPMC.SetPriceModValue("Hinge Price", fValue)
-            AddPricingHistory("Hinge Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "x", 56387, fAmount, False)
+            AddPricingHistory("Hinge Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "x", 56387, fAmount, False)
         End If
 
         bApply = winProps.iPType = ProductTypes.DoorGarden AndAlso winProps.iSeriesID = 14 AndAlso winProps.QV84_Hardware_HingeTypeAnswer <> "Stainless Steel ball-bearing (US32D)" AndAlso winProps.QV84_Hardware_HingeTypeAnswer <> "Brass Spring Loaded" AndAlso winProps.QV84_Hardware_HingeTypeAnswer <> "Silver Spring Loaded"
@@ -116,7 +116,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue *= winPMC.GetPriceModValue("Hinge Price")
 
             winPMC.SetPriceModValue("Hinge Price", fValue)
-            AddPricingHistory("Hinge Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "x", 56330, fAmount, False)
+            AddPricingHistory("Hinge Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "x", 56330, fAmount, False)
         End If
 
         bApply = winProps.iPType = ProductTypes.DoorPatio AndAlso winProps.iSeriesID = 14 AndAlso winProps.QV84_Hardware_HingeTypeAnswer <> "Stainless Steel ball-bearing (US32D)" AndAlso winProps.QV84_Hardware_HingeTypeAnswer <> "Brass Spring Loaded" AndAlso winProps.QV84_Hardware_HingeTypeAnswer <> "Silver Spring Loaded"
@@ -135,7 +135,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue *= winPMC.GetPriceModValue("Hinge Price")
 
             winPMC.SetPriceModValue("Hinge Price", fValue)
-            AddPricingHistory("Hinge Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "x", 56388, fAmount, False)
+            AddPricingHistory("Hinge Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "x", 56388, fAmount, False)
         End If
 
         ' View doors are not excluded from the lookup above. This block runs after it and
@@ -166,7 +166,7 @@ Partial Public Class GeneratedScript_Pricing
             fAmount = fValue
 
             winPMC.SetPriceModValue("Hinge Price", fValue)
-            AddPricingHistory("Hinge Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 56332, fAmount, False)
+            AddPricingHistory("Hinge Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 56332, fAmount, False)
         End If
 
         ' The finial base price is a flat 14 for any non-sliding series 14 unit whose finial
@@ -185,7 +185,7 @@ Partial Public Class GeneratedScript_Pricing
             fAmount = fValue
 
             winPMC.SetPriceModValue("Finial Price", fValue)
-            AddPricingHistory("Finial Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 56375, fAmount, False)
+            AddPricingHistory("Finial Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 56375, fAmount, False)
         End If
 
         ' The finial multipliers test only product type and series, not the finial answer, so
@@ -226,7 +226,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue *= winPMC.GetPriceModValue("Finial Price")
 
             winPMC.SetPriceModValue("Finial Price", fValue)
-            AddPricingHistory("Finial Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "x", 56394, fAmount, False)
+            AddPricingHistory("Finial Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "x", 56394, fAmount, False)
         End If
 
         bApply = winProps.iPType = ProductTypes.DoorGarden AndAlso winProps.iSeriesID = 14
@@ -245,7 +245,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue *= winPMC.GetPriceModValue("Finial Price")
 
             winPMC.SetPriceModValue("Finial Price", fValue)
-            AddPricingHistory("Finial Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "x", 56395, fAmount, False)
+            AddPricingHistory("Finial Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "x", 56395, fAmount, False)
         End If
 
         bApply = winProps.iPType = ProductTypes.DoorPatio AndAlso winProps.iSeriesID = 14
@@ -264,7 +264,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue *= winPMC.GetPriceModValue("Finial Price")
 
             winPMC.SetPriceModValue("Finial Price", fValue)
-            AddPricingHistory("Finial Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "x", 56396, fAmount, False)
+            AddPricingHistory("Finial Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "x", 56396, fAmount, False)
         End If
 
         ' Unlike the view door hinge reset, this finial reset does not require the sidelite
@@ -297,7 +297,7 @@ Partial Public Class GeneratedScript_Pricing
             fAmount = fValue
 
             winPMC.SetPriceModValue("Finial Price", fValue)
-            AddPricingHistory("Finial Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 56397, fAmount, False)
+            AddPricingHistory("Finial Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 56397, fAmount, False)
         End If
 
         ' Contour glass moulding starts at a flat 10 for Commodity Door or Promo Plus units
@@ -326,7 +326,7 @@ Partial Public Class GeneratedScript_Pricing
             fAmount = fValue
 
             winPMC.SetPriceModValue("Contour Glass Moulding", fValue)
-            AddPricingHistory("Contour Glass Moulding", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 56379, fAmount, False)
+            AddPricingHistory("Contour Glass Moulding", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 56379, fAmount, False)
         End If
 
         ' Glass quantity multipliers apply only while the quantity question is visible. Each
@@ -357,7 +357,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue *= winPMC.GetPriceModValue("Contour Glass Moulding")
 
             winPMC.SetPriceModValue("Contour Glass Moulding", fValue)
-            AddPricingHistory("Contour Glass Moulding", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "x", 56384, fAmount, False)
+            AddPricingHistory("Contour Glass Moulding", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "x", 56384, fAmount, False)
         End If
 
         bApply = winProps.iSeriesID = 14 AndAlso winProps.QV125_UnitType_CommodityDoorAnswer = "Commodity Door" AndAlso winProps.QV59_DoorPanel_GlassQuantityAnswer = "3" AndAlso IsVisible(winProps.Q59_DoorPanel_GlassQuantity) AndAlso winProps.QV37_DoorPanel_GlassMouldingAnswer = "PVC Interior / PVC Exterior"
@@ -386,7 +386,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue *= winPMC.GetPriceModValue("Contour Glass Moulding")
 
             winPMC.SetPriceModValue("Contour Glass Moulding", fValue)
-            AddPricingHistory("Contour Glass Moulding", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "x", 56385, fAmount, False)
+            AddPricingHistory("Contour Glass Moulding", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "x", 56385, fAmount, False)
         End If
 
         bApply = winProps.iSeriesID = 14 AndAlso winProps.QV125_UnitType_CommodityDoorAnswer = "Commodity Door" AndAlso winProps.QV59_DoorPanel_GlassQuantityAnswer = "4" AndAlso IsVisible(winProps.Q59_DoorPanel_GlassQuantity) AndAlso winProps.QV37_DoorPanel_GlassMouldingAnswer = "PVC Interior / PVC Exterior"
@@ -414,7 +414,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue *= winPMC.GetPriceModValue("Contour Glass Moulding")
 
             winPMC.SetPriceModValue("Contour Glass Moulding", fValue)
-            AddPricingHistory("Contour Glass Moulding", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "x", 60277, fAmount, False)
+            AddPricingHistory("Contour Glass Moulding", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "x", 60277, fAmount, False)
         End If
 
         ' The door type x2 stacks on top of the glass quantity multiplier. For example, two
@@ -485,7 +485,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue *= winPMC.GetPriceModValue("Contour Glass Moulding")
 
             winPMC.SetPriceModValue("Contour Glass Moulding", fValue)
-            AddPricingHistory("Contour Glass Moulding", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "x", 56386, fAmount, False)
+            AddPricingHistory("Contour Glass Moulding", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "x", 56386, fAmount, False)
         End If
 
         ' Chr(34) inserts a double quote, so the answer matched reads Edge Cap and 18" lock
@@ -505,7 +505,7 @@ Partial Public Class GeneratedScript_Pricing
             fAmount = fValue
 
             winPMC.SetPriceModValue("Edge Cap and 18in. lock block", fValue)
-            AddPricingHistory("Edge Cap and 18in. lock block", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 56376, fAmount, False)
+            AddPricingHistory("Edge Cap and 18in. lock block", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 56376, fAmount, False)
         End If
 
         ' Both venting layouts double the edge cap charge, so 16 becomes 32. The answer test
@@ -535,7 +535,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue *= winPMC.GetPriceModValue("Edge Cap and 18in. lock block")
 
             winPMC.SetPriceModValue("Edge Cap and 18in. lock block", fValue)
-            AddPricingHistory("Edge Cap and 18in. lock block", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "x", 56381, fAmount, False)
+            AddPricingHistory("Edge Cap and 18in. lock block", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "x", 56381, fAmount, False)
         End If
 
         ' Latch preparation excludes both sliding and view doors and requires the prep
@@ -554,7 +554,7 @@ Partial Public Class GeneratedScript_Pricing
             fAmount = fValue
 
             winPMC.SetPriceModValue("Latch with plate preparation charge", fValue)
-            AddPricingHistory("Latch with plate preparation charge", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 56378, fAmount, False)
+            AddPricingHistory("Latch with plate preparation charge", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 56378, fAmount, False)
         End If
 
         ' This multiplier tests only series and venting layout, not the latch answer, so it
@@ -584,7 +584,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue *= winPMC.GetPriceModValue("Latch with plate preparation charge")
 
             winPMC.SetPriceModValue("Latch with plate preparation charge", fValue)
-            AddPricingHistory("Latch with plate preparation charge", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "x", 56382, fAmount, False)
+            AddPricingHistory("Latch with plate preparation charge", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "x", 56382, fAmount, False)
         End If
 
         ' "Yes" and "Strike and plate" are different answers to the same question, so at most
@@ -604,7 +604,7 @@ Partial Public Class GeneratedScript_Pricing
             fAmount = fValue
 
             winPMC.SetPriceModValue("Strike Prep", fValue)
-            AddPricingHistory("Strike Prep", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 56368, fAmount, False)
+            AddPricingHistory("Strike Prep", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 56368, fAmount, False)
         End If
 
         bApply = winProps.iSeriesID = 14 AndAlso winProps.QV88_Hardware_PrepWoodFrameforSecurityPlateAnswer = "Strike and plate"
@@ -621,7 +621,7 @@ Partial Public Class GeneratedScript_Pricing
             fAmount = fValue
 
             winPMC.SetPriceModValue("Strike Prep", fValue)
-            AddPricingHistory("Strike Prep", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 56369, fAmount, False)
+            AddPricingHistory("Strike Prep", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 56369, fAmount, False)
         End If
 
         ' The security plate is keyed off the strike option question and uses its own price
@@ -640,7 +640,7 @@ Partial Public Class GeneratedScript_Pricing
             fAmount = fValue
 
             winPMC.SetPriceModValue("Security Plate Price", fValue)
-            AddPricingHistory("Security Plate Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.None, -1.0F, "=", 7099, fAmount, False)
+            AddPricingHistory("Security Plate Price", fValue, iUnit, -1.0F, WeltaRia.SubUnitTypes.NotSpecified, -1.0F, "=", 7099, fAmount, False)
         End If
 
     End Sub

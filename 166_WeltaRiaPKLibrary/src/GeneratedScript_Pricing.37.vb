@@ -81,9 +81,9 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Deadbolt Discount", mod_result)
                 ' The arguments, in order, are the name, the rounded result, the unit index, -1,
-                ' SubUnitTypes.None, -1, the operation symbol, the entry's own history id, and the
+                ' SubUnitTypes.NotSpecified, -1, the operation symbol, the entry's own history id, and the
                 ' unscaled base. The final flag is False for top-level names.
-                AddPricingHistory("Deadbolt Discount", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87704, baseValue, False)
+                AddPricingHistory("Deadbolt Discount", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87704, baseValue, False)
 
 
                 ' Names of the form "Parent:Child" are separate keys in the container. This one is
@@ -96,7 +96,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Deadbolt Discount:Deadbolt included", mod_result)
                 ' The final flag is True for the colon-named entries.
-                AddPricingHistory("Deadbolt Discount:Deadbolt included", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87705, baseValue, True)
+                AddPricingHistory("Deadbolt Discount:Deadbolt included", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87705, baseValue, True)
 
 
                 mod_result = 0
@@ -105,7 +105,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Deadbolt Discount:Deadbolt Included Preferred Only")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Deadbolt Discount:Deadbolt Included Preferred Only", mod_result)
-                AddPricingHistory("Deadbolt Discount:Deadbolt Included Preferred Only", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87706, baseValue, True)
+                AddPricingHistory("Deadbolt Discount:Deadbolt Included Preferred Only", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87706, baseValue, True)
 
 
                 mod_result = 0
@@ -117,7 +117,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Decorative Shelf")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Decorative Shelf", mod_result)
-                AddPricingHistory("Decorative Shelf", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87707, baseValue, False)
+                AddPricingHistory("Decorative Shelf", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87707, baseValue, False)
 
 
                 mod_result = 0
@@ -126,7 +126,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Pull Bar")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Pull Bar", mod_result)
-                AddPricingHistory("Pull Bar", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87708, baseValue, False)
+                AddPricingHistory("Pull Bar", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87708, baseValue, False)
 
 
                 mod_result = 0
@@ -135,7 +135,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Door Knocker Price")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Door Knocker Price", mod_result)
-                AddPricingHistory("Door Knocker Price", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87709, baseValue, False)
+                AddPricingHistory("Door Knocker Price", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87709, baseValue, False)
 
 
                 mod_result = 0
@@ -144,7 +144,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Door Viewer Discount")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Door Viewer Discount", mod_result)
-                AddPricingHistory("Door Viewer Discount", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87710, baseValue, False)
+                AddPricingHistory("Door Viewer Discount", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87710, baseValue, False)
 
 
                 mod_result = 0
@@ -153,7 +153,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Door Viewer Discount:Free Door Viewer")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Door Viewer Discount:Free Door Viewer", mod_result)
-                AddPricingHistory("Door Viewer Discount:Free Door Viewer", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87711, baseValue, True)
+                AddPricingHistory("Door Viewer Discount:Free Door Viewer", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87711, baseValue, True)
 
 
                 mod_result = 0
@@ -162,7 +162,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Dynastie Moulding")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Dynastie Moulding", mod_result)
-                AddPricingHistory("Dynastie Moulding", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87712, baseValue, False)
+                AddPricingHistory("Dynastie Moulding", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87712, baseValue, False)
 
 
                 mod_result = 0
@@ -171,7 +171,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Edge Cap and 18in. lock block")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Edge Cap and 18in. lock block", mod_result)
-                AddPricingHistory("Edge Cap and 18in. lock block", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87713, baseValue, False)
+                AddPricingHistory("Edge Cap and 18in. lock block", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87713, baseValue, False)
 
 
                 mod_result = 0
@@ -182,7 +182,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Edge Cap Discount")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Edge Cap Discount", mod_result)
-                AddPricingHistory("Edge Cap Discount", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87714, baseValue, False)
+                AddPricingHistory("Edge Cap Discount", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87714, baseValue, False)
 
 
                 mod_result = 0
@@ -191,7 +191,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Edge Cap Discount:Edge Cap Free")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Edge Cap Discount:Edge Cap Free", mod_result)
-                AddPricingHistory("Edge Cap Discount:Edge Cap Free", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87715, baseValue, True)
+                AddPricingHistory("Edge Cap Discount:Edge Cap Free", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87715, baseValue, True)
 
 
                 mod_result = 0
@@ -200,7 +200,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Edge Cap Discount:Edge Cap Free Preferred Only")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Edge Cap Discount:Edge Cap Free Preferred Only", mod_result)
-                AddPricingHistory("Edge Cap Discount:Edge Cap Free Preferred Only", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87716, baseValue, True)
+                AddPricingHistory("Edge Cap Discount:Edge Cap Free Preferred Only", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87716, baseValue, True)
 
 
                 mod_result = 0
@@ -209,7 +209,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Fiberglass Charge")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Fiberglass Charge", mod_result)
-                AddPricingHistory("Fiberglass Charge", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87717, baseValue, False)
+                AddPricingHistory("Fiberglass Charge", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87717, baseValue, False)
 
 
                 mod_result = 0
@@ -218,7 +218,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Finial Price")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Finial Price", mod_result)
-                AddPricingHistory("Finial Price", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87718, baseValue, False)
+                AddPricingHistory("Finial Price", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87718, baseValue, False)
 
 
                 mod_result = 0
@@ -227,7 +227,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Fire Rated")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Fire Rated", mod_result)
-                AddPricingHistory("Fire Rated", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87719, baseValue, False)
+                AddPricingHistory("Fire Rated", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87719, baseValue, False)
 
 
                 mod_result = 0
@@ -236,7 +236,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Frame Prep for Storm Door")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Frame Prep for Storm Door", mod_result)
-                AddPricingHistory("Frame Prep for Storm Door", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87720, baseValue, False)
+                AddPricingHistory("Frame Prep for Storm Door", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87720, baseValue, False)
 
 
                 mod_result = 0
@@ -245,7 +245,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Frame prepared to receive keepers charge")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Frame prepared to receive keepers charge", mod_result)
-                AddPricingHistory("Frame prepared to receive keepers charge", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87721, baseValue, False)
+                AddPricingHistory("Frame prepared to receive keepers charge", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87721, baseValue, False)
 
 
                 mod_result = 0
@@ -256,7 +256,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Frame Thickness Discount")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Frame Thickness Discount", mod_result)
-                AddPricingHistory("Frame Thickness Discount", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87722, baseValue, False)
+                AddPricingHistory("Frame Thickness Discount", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87722, baseValue, False)
 
 
                 mod_result = 0
@@ -265,7 +265,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Frame Thickness Discount:Free Thickness Pref Only")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Frame Thickness Discount:Free Thickness Pref Only", mod_result)
-                AddPricingHistory("Frame Thickness Discount:Free Thickness Pref Only", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87723, baseValue, True)
+                AddPricingHistory("Frame Thickness Discount:Free Thickness Pref Only", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87723, baseValue, True)
 
 
                 mod_result = 0
@@ -274,7 +274,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Frame Thickness Discount:Free Thickness Upcharge")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Frame Thickness Discount:Free Thickness Upcharge", mod_result)
-                AddPricingHistory("Frame Thickness Discount:Free Thickness Upcharge", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87724, baseValue, True)
+                AddPricingHistory("Frame Thickness Discount:Free Thickness Upcharge", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87724, baseValue, True)
 
 
                 mod_result = 0
@@ -289,7 +289,7 @@ Partial Public Class GeneratedScript_Pricing
                 oPriceModBreakdown.SetPriceModValue("Glass Moulding", mod_result)
                 ' "/" records that this entry divided, matching the reversed operation above;
                 ' every other entry logs "x".
-                AddPricingHistory("Glass Moulding", mod_result, wIdx, -1, SubUnitTypes.None, -1, "/", 87725, baseValue, False)
+                AddPricingHistory("Glass Moulding", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "/", 87725, baseValue, False)
 
 
                 mod_result = 0
@@ -298,7 +298,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Hinge Price")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Hinge Price", mod_result)
-                AddPricingHistory("Hinge Price", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87726, baseValue, False)
+                AddPricingHistory("Hinge Price", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87726, baseValue, False)
 
 
                 mod_result = 0
@@ -309,7 +309,7 @@ Partial Public Class GeneratedScript_Pricing
                 oPriceModBreakdown.SetPriceModValue("Hinge Quantity", mod_result)
                 ' Hinge Quantity has no colon in its name but still passes True as the final flag,
                 ' like the colon-named entries.
-                AddPricingHistory("Hinge Quantity", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87727, baseValue, True)
+                AddPricingHistory("Hinge Quantity", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87727, baseValue, True)
 
 
                 mod_result = 0
@@ -320,7 +320,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Hinge Type Discount")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Hinge Type Discount", mod_result)
-                AddPricingHistory("Hinge Type Discount", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87728, baseValue, False)
+                AddPricingHistory("Hinge Type Discount", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87728, baseValue, False)
 
 
                 mod_result = 0
@@ -329,7 +329,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Hinge Type Discount:Ball Bearing Free")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Hinge Type Discount:Ball Bearing Free", mod_result)
-                AddPricingHistory("Hinge Type Discount:Ball Bearing Free", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87729, baseValue, True)
+                AddPricingHistory("Hinge Type Discount:Ball Bearing Free", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87729, baseValue, True)
 
 
                 mod_result = 0
@@ -338,7 +338,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Hinge Type Discount:Ball Bearing Free Pref Only")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Hinge Type Discount:Ball Bearing Free Pref Only", mod_result)
-                AddPricingHistory("Hinge Type Discount:Ball Bearing Free Pref Only", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87730, baseValue, True)
+                AddPricingHistory("Hinge Type Discount:Ball Bearing Free Pref Only", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87730, baseValue, True)
 
 
                 mod_result = 0
@@ -347,7 +347,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Interior Moulding")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Interior Moulding", mod_result)
-                AddPricingHistory("Interior Moulding", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87731, baseValue, False)
+                AddPricingHistory("Interior Moulding", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87731, baseValue, False)
 
 
                 mod_result = 0
@@ -356,7 +356,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Keyed Alike Price")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Keyed Alike Price", mod_result)
-                AddPricingHistory("Keyed Alike Price", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87732, baseValue, False)
+                AddPricingHistory("Keyed Alike Price", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87732, baseValue, False)
 
 
                 mod_result = 0
@@ -365,7 +365,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Latch with plate preparation charge")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Latch with plate preparation charge", mod_result)
-                AddPricingHistory("Latch with plate preparation charge", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87733, baseValue, False)
+                AddPricingHistory("Latch with plate preparation charge", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87733, baseValue, False)
 
 
                 mod_result = 0
@@ -376,7 +376,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Lite Discount")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Lite Discount", mod_result)
-                AddPricingHistory("Lite Discount", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87734, baseValue, False)
+                AddPricingHistory("Lite Discount", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87734, baseValue, False)
 
 
                 mod_result = 0
@@ -385,7 +385,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Lite Price")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Lite Price", mod_result)
-                AddPricingHistory("Lite Price", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87735, baseValue, False)
+                AddPricingHistory("Lite Price", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87735, baseValue, False)
 
 
                 mod_result = 0
@@ -396,7 +396,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Lite Price:Lite Price 15 pct off")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Lite Price:Lite Price 15 pct off", mod_result)
-                AddPricingHistory("Lite Price:Lite Price 15 pct off", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87736, baseValue, True)
+                AddPricingHistory("Lite Price:Lite Price 15 pct off", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87736, baseValue, True)
 
 
                 mod_result = 0
@@ -407,7 +407,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Lite Price:Preferred QC pricing in ON")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Lite Price:Preferred QC pricing in ON", mod_result)
-                AddPricingHistory("Lite Price:Preferred QC pricing in ON", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87737, baseValue, True)
+                AddPricingHistory("Lite Price:Preferred QC pricing in ON", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87737, baseValue, True)
 
 
                 mod_result = 0
@@ -416,7 +416,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Mail Slot Price")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Mail Slot Price", mod_result)
-                AddPricingHistory("Mail Slot Price", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87738, baseValue, False)
+                AddPricingHistory("Mail Slot Price", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87738, baseValue, False)
 
 
                 mod_result = 0
@@ -425,7 +425,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Mastergrain slab upcharge")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Mastergrain slab upcharge", mod_result)
-                AddPricingHistory("Mastergrain slab upcharge", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87739, baseValue, False)
+                AddPricingHistory("Mastergrain slab upcharge", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87739, baseValue, False)
 
 
                 mod_result = 0
@@ -434,7 +434,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Multipoint Hardware Price")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Multipoint Hardware Price", mod_result)
-                AddPricingHistory("Multipoint Hardware Price", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87740, baseValue, False)
+                AddPricingHistory("Multipoint Hardware Price", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87740, baseValue, False)
 
 
                 mod_result = 0
@@ -443,7 +443,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Noble Panel")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Noble Panel", mod_result)
-                AddPricingHistory("Noble Panel", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87741, baseValue, False)
+                AddPricingHistory("Noble Panel", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87741, baseValue, False)
 
 
                 mod_result = 0
@@ -452,7 +452,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Non-Stock Slab Upcharge")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Non-Stock Slab Upcharge", mod_result)
-                AddPricingHistory("Non-Stock Slab Upcharge", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87742, baseValue, False)
+                AddPricingHistory("Non-Stock Slab Upcharge", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87742, baseValue, False)
 
 
                 mod_result = 0
@@ -461,7 +461,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Paint - Glass Moulding")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Paint - Glass Moulding", mod_result)
-                AddPricingHistory("Paint - Glass Moulding", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87743, baseValue, False)
+                AddPricingHistory("Paint - Glass Moulding", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87743, baseValue, False)
 
 
                 mod_result = 0
@@ -470,7 +470,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Paint - Prestige Moulding")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Paint - Prestige Moulding", mod_result)
-                AddPricingHistory("Paint - Prestige Moulding", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87744, baseValue, False)
+                AddPricingHistory("Paint - Prestige Moulding", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87744, baseValue, False)
 
 
                 mod_result = 0
@@ -479,7 +479,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Paint - Slab, Glass Moulding and Sweep (U)")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Paint - Slab, Glass Moulding and Sweep (U)", mod_result)
-                AddPricingHistory("Paint - Slab, Glass Moulding and Sweep (U)", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87745, baseValue, False)
+                AddPricingHistory("Paint - Slab, Glass Moulding and Sweep (U)", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87745, baseValue, False)
 
 
                 mod_result = 0
@@ -488,7 +488,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Panel Size Upcharge")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Panel Size Upcharge", mod_result)
-                AddPricingHistory("Panel Size Upcharge", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87746, baseValue, False)
+                AddPricingHistory("Panel Size Upcharge", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87746, baseValue, False)
 
 
                 mod_result = 0
@@ -497,7 +497,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Part Price")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Part Price", mod_result)
-                AddPricingHistory("Part Price", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87747, baseValue, False)
+                AddPricingHistory("Part Price", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87747, baseValue, False)
 
 
                 mod_result = 0
@@ -506,7 +506,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Peep Site Price")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Peep Site Price", mod_result)
-                AddPricingHistory("Peep Site Price", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87748, baseValue, False)
+                AddPricingHistory("Peep Site Price", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87748, baseValue, False)
 
 
                 mod_result = 0
@@ -515,7 +515,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Polyflex Strip")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Polyflex Strip", mod_result)
-                AddPricingHistory("Polyflex Strip", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87749, baseValue, False)
+                AddPricingHistory("Polyflex Strip", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87749, baseValue, False)
 
 
                 mod_result = 0
@@ -524,7 +524,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Post Interior Capping")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Post Interior Capping", mod_result)
-                AddPricingHistory("Post Interior Capping", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87750, baseValue, False)
+                AddPricingHistory("Post Interior Capping", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87750, baseValue, False)
 
 
                 mod_result = 0
@@ -535,7 +535,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Pref. Selection Disc.")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Pref. Selection Disc.", mod_result)
-                AddPricingHistory("Pref. Selection Disc.", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87751, baseValue, False)
+                AddPricingHistory("Pref. Selection Disc.", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87751, baseValue, False)
 
 
                 mod_result = 0
@@ -546,7 +546,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Pref. Selection Disc.:Preferred QC pricing in ON")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Pref. Selection Disc.:Preferred QC pricing in ON", mod_result)
-                AddPricingHistory("Pref. Selection Disc.:Preferred QC pricing in ON", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87752, baseValue, True)
+                AddPricingHistory("Pref. Selection Disc.:Preferred QC pricing in ON", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87752, baseValue, True)
 
 
                 ' Prestige Moulding uses a base of 2.45 instead of 3.8. Example: a stored 3 gives
@@ -557,7 +557,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Prestige Moulding")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Prestige Moulding", mod_result)
-                AddPricingHistory("Prestige Moulding", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87753, baseValue, False)
+                AddPricingHistory("Prestige Moulding", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87753, baseValue, False)
 
 
                 mod_result = 0
@@ -567,7 +567,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Screen")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Screen", mod_result)
-                AddPricingHistory("Screen", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87754, baseValue, False)
+                AddPricingHistory("Screen", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87754, baseValue, False)
 
 
                 mod_result = 0
@@ -576,7 +576,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Security Package Discount")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Security Package Discount", mod_result)
-                AddPricingHistory("Security Package Discount", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87755, baseValue, False)
+                AddPricingHistory("Security Package Discount", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87755, baseValue, False)
 
 
                 mod_result = 0
@@ -585,7 +585,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Security Plate Price")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Security Plate Price", mod_result)
-                AddPricingHistory("Security Plate Price", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87756, baseValue, False)
+                AddPricingHistory("Security Plate Price", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87756, baseValue, False)
 
 
                 ' Shipping and Handling is the other entry on the 2.45 base. Every remaining entry
@@ -596,7 +596,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Shipping and Handling")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Shipping and Handling", mod_result)
-                AddPricingHistory("Shipping and Handling", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87757, baseValue, False)
+                AddPricingHistory("Shipping and Handling", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87757, baseValue, False)
 
 
                 ' Back to the 3.8 base for every remaining entry.
@@ -606,7 +606,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Sidelite Standard Glass Upcharge")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Sidelite Standard Glass Upcharge", mod_result)
-                AddPricingHistory("Sidelite Standard Glass Upcharge", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87758, baseValue, False)
+                AddPricingHistory("Sidelite Standard Glass Upcharge", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87758, baseValue, False)
 
 
                 mod_result = 0
@@ -615,7 +615,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Special Commodity Panel")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Special Commodity Panel", mod_result)
-                AddPricingHistory("Special Commodity Panel", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87759, baseValue, False)
+                AddPricingHistory("Special Commodity Panel", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87759, baseValue, False)
 
 
                 mod_result = 0
@@ -624,7 +624,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Spring Or Stainless Hinge Price")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Spring Or Stainless Hinge Price", mod_result)
-                AddPricingHistory("Spring Or Stainless Hinge Price", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87760, baseValue, False)
+                AddPricingHistory("Spring Or Stainless Hinge Price", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87760, baseValue, False)
 
 
                 mod_result = 0
@@ -633,7 +633,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Stain Charges")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Stain Charges", mod_result)
-                AddPricingHistory("Stain Charges", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87761, baseValue, False)
+                AddPricingHistory("Stain Charges", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87761, baseValue, False)
 
 
                 mod_result = 0
@@ -642,7 +642,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Staining - Glass Moulding")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Staining - Glass Moulding", mod_result)
-                AddPricingHistory("Staining - Glass Moulding", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87762, baseValue, False)
+                AddPricingHistory("Staining - Glass Moulding", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87762, baseValue, False)
 
 
                 mod_result = 0
@@ -651,7 +651,7 @@ Partial Public Class GeneratedScript_Pricing
                 mod_result *= oPriceModBreakdown.GetPriceModValue("Staining - Slab")
                 mod_result = Round(mod_result, 1, RoundingDirections.Up)
                 oPriceModBreakdown.SetPriceModValue("Staining - Slab", mod_result)
-                AddPricingHistory("Staining - Slab", mod_result, wIdx, -1, SubUnitTypes.None, -1, "x", 87763, baseValue, False)
+                AddPricingHistory("Staining - Slab", mod_result, wIdx, -1, SubUnitTypes.NotSpecified, -1, "x", 87763, baseValue, False)
 
             End If
 

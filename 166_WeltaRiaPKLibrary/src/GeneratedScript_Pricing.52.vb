@@ -28,7 +28,7 @@ ByVal iUnit As Integer)
                 ''        return 0;
                 If ((winProps.QV15_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside" AndAlso IsVisible(winProps.Q15_Frame_InteriorFrameMaterial) = True)) Then '' ID: 4234
                     ''        Lookup(MyProduct.ProductPriceBook,"Slider PVC Int Ext. 8 1-4 or 9 1-4 PVC 3 sides", "0", Width, 0.0);
-                    Dim actuallookupPricingDimreturn1 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. 8 1-4 or 9 1-4 PVC 3 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoErr, m_iPriceBookID)
+                    Dim actuallookupPricingDimreturn1 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. 8 1-4 or 9 1-4 PVC 3 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoRound, m_iPriceBookID)
                     ' The lookup above reads the containing unit's width, not the extension width.
                     ' The extension answers only choose which table is read. The table name must
                     ' match the price book entry exactly, and m_iPriceBookID is what this code
@@ -61,7 +61,7 @@ ByVal iUnit As Integer)
                 ''        return 0;
                 If ((winProps.QV15_Frame_InteriorFrameMaterialAnswer = "Wood Inside" AndAlso IsVisible(winProps.Q15_Frame_InteriorFrameMaterial) = True)) Then '' ID: 42358
                     ''        Lookup(MyProduct.ProductPriceBook,"Slider PVC Int Ext. 8 1-4 or 9 1-4 WOOD 3 sides", "0", Width, 0.0);
-                    Dim actuallookupPricingDimreturn2 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. 8 1-4 or 9 1-4 WOOD 3 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoErr, m_iPriceBookID)
+                    Dim actuallookupPricingDimreturn2 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. 8 1-4 or 9 1-4 WOOD 3 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoRound, m_iPriceBookID)
                     ' This block differs from the one before only in requiring "Wood Inside". The
                     ' material answer can equal only one of the two strings, so the two blocks
                     ' never both run. Any other material, or a hidden material question, leaves a
@@ -91,7 +91,7 @@ ByVal iUnit As Integer)
                 ''        return 0;
                 If ((winProps.QV15_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside" AndAlso IsVisible(winProps.Q15_Frame_InteriorFrameMaterial) = True)) Then '' ID: 4234
                     ''        Lookup(MyProduct.ProductPriceBook,"Slider PVC Int Ext. 8 1-4 or 9 1-4 PVC 4 sides", "0", Width, 0.0);
-                    Dim actuallookupPricingDimreturn3 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. 8 1-4 or 9 1-4 PVC 4 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoErr, m_iPriceBookID)
+                    Dim actuallookupPricingDimreturn3 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. 8 1-4 or 9 1-4 PVC 4 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoRound, m_iPriceBookID)
                     ' Four-sided PVC. Together, the four standard blocks cover each pairing of
                     ' sides and material exactly once. A side answer other than "Applied 3 Sides"
                     ' or "Applied 4 Sides" prices nothing here.
@@ -118,7 +118,7 @@ ByVal iUnit As Integer)
                 ''        return 0;
                 If ((winProps.QV15_Frame_InteriorFrameMaterialAnswer = "Wood Inside" AndAlso IsVisible(winProps.Q15_Frame_InteriorFrameMaterial) = True)) Then '' ID: 4234
                     ''        Lookup(MyProduct.ProductPriceBook,"Slider PVC Int Ext. 8 1-4 or 9 1-4 WOOD 4 sides", "0", Width, 0.0);
-                    Dim actuallookupPricingDimreturn4 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. 8 1-4 or 9 1-4 WOOD 4 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoErr, m_iPriceBookID)
+                    Dim actuallookupPricingDimreturn4 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. 8 1-4 or 9 1-4 WOOD 4 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoRound, m_iPriceBookID)
                     ' Last standard block. Nothing in this method falls back to a default table,
                     ' so a new side count or material needs its own block and table name.
                     Dim fpctuallookupPricingDimreturn4 As Single = actuallookupPricingDimreturn4
@@ -146,7 +146,7 @@ ByVal iUnit As Integer)
                 ''        return 0;
                 If ((winProps.QV24_Frame_InteriorJambExtensionApplicationMethodAnswer = "Applied 3 Sides" AndAlso IsVisible(winProps.Q24_Frame_InteriorJambExtensionApplicationMethod) = True)) Then '' ID: 42836
                     ''        Lookup(MyProduct.ProductPriceBook,"Slider PVC Int Ext. Custom 2 to 12 3 sides", "0", Width, 0.0);
-                    Dim actuallookupPricingDimreturn5 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. Custom 2 to 12 3 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoErr, m_iPriceBookID)
+                    Dim actuallookupPricingDimreturn5 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. Custom 2 to 12 3 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoRound, m_iPriceBookID)
                     ' Custom widths from just above 2 up to and including 12 land here, for
                     ' example 2.5 or 12. A width of exactly 2 belongs to the narrow tables below,
                     ' and 12.5 matches no block. 2 and 12 are exact in binary floating point, so
@@ -178,7 +178,7 @@ ByVal iUnit As Integer)
                 ''        return 0;
                 If ((winProps.QV24_Frame_InteriorJambExtensionApplicationMethodAnswer = "Applied 4 Sides" AndAlso IsVisible(winProps.Q24_Frame_InteriorJambExtensionApplicationMethod) = True)) Then '' ID: 42847
                     ''        Lookup(MyProduct.ProductPriceBook,"Slider PVC Int Ext. Custom 2 to 12 4 sides", "0", Width, 0.0);
-                    Dim actuallookupPricingDimreturn6 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. Custom 2 to 12 4 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoErr, m_iPriceBookID)
+                    Dim actuallookupPricingDimreturn6 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. Custom 2 to 12 4 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoRound, m_iPriceBookID)
                     ' Four-sided counterpart of the block above. The side answer keeps the two
                     ' blocks exclusive.
                     Dim fpctuallookupPricingDimreturn6 As Single = actuallookupPricingDimreturn6
@@ -211,7 +211,7 @@ ByVal iUnit As Integer)
                     ''        return 0;
                     If ((winProps.QV15_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside" AndAlso IsVisible(winProps.Q15_Frame_InteriorFrameMaterial) = True)) Then '' ID: 4234
                         ''        Lookup(MyProduct.ProductPriceBook,"Slider PVC Int Ext. Custom 3-4 a 2 PVC 3 sides", "0", Width, 0.0);
-                        Dim actuallookupPricingDimreturn7 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. Custom 3-4 a 2 PVC 3 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoErr, m_iPriceBookID)
+                        Dim actuallookupPricingDimreturn7 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. Custom 3-4 a 2 PVC 3 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoRound, m_iPriceBookID)
                         ' The narrow range takes widths above 0.75 up to and including 2, for
                         ' example 1 or 2. 0.75 is exact in binary floating point, so an entered
                         ' 0.75 is not greater and is excluded. Zero or a negative width matches no
@@ -248,7 +248,7 @@ ByVal iUnit As Integer)
                     ''        return 0;
                     If ((winProps.QV15_Frame_InteriorFrameMaterialAnswer = "Wood Inside" AndAlso IsVisible(winProps.Q15_Frame_InteriorFrameMaterial) = True)) Then '' ID: 4234
                         ''        Lookup(MyProduct.ProductPriceBook,"Slider PVC Int Ext. Custom 3-4 a 2 WOOD 3 sides", "0", Width, 0.0);
-                        Dim actuallookupPricingDimreturn8 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. Custom 3-4 a 2 WOOD 3 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoErr, m_iPriceBookID)
+                        Dim actuallookupPricingDimreturn8 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. Custom 3-4 a 2 WOOD 3 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoRound, m_iPriceBookID)
                         ' Three-sided Wood, exclusive with the narrow PVC block above through the
                         ' material answer.
                         Dim fpctuallookupPricingDimreturn8 As Single = actuallookupPricingDimreturn8
@@ -280,7 +280,7 @@ ByVal iUnit As Integer)
                     ''        return 0;
                     If ((winProps.QV15_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside" AndAlso IsVisible(winProps.Q15_Frame_InteriorFrameMaterial) = True)) Then '' ID: 4234
                         ''        Lookup(MyProduct.ProductPriceBook,"Slider PVC Int Ext. Custom 3-4 a 2 PVC 4 sides", "0", Width, 0.0);
-                        Dim actuallookupPricingDimreturn9 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. Custom 3-4 a 2 PVC 4 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoErr, m_iPriceBookID)
+                        Dim actuallookupPricingDimreturn9 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. Custom 3-4 a 2 PVC 4 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoRound, m_iPriceBookID)
                         ' Four-sided PVC in the narrow range. The side answer keeps it apart from
                         ' the three-sided PVC block.
                         Dim fpctuallookupPricingDimreturn9 As Single = actuallookupPricingDimreturn9
@@ -312,7 +312,7 @@ ByVal iUnit As Integer)
                     ''        return 0;
                     If ((winProps.QV15_Frame_InteriorFrameMaterialAnswer = "Wood Inside" AndAlso IsVisible(winProps.Q15_Frame_InteriorFrameMaterial) = True)) Then '' ID: 4234
                         ''        Lookup(MyProduct.ProductPriceBook,"Slider PVC Int Ext. Custom 3-4 a 2 WOOD 4 sides", "0", Width, 0.0);
-                        Dim actuallookupPricingDimreturn10 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. Custom 3-4 a 2 WOOD 4 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoErr, m_iPriceBookID)
+                        Dim actuallookupPricingDimreturn10 As Single = Me.DataAccess.LookupPricingDim("Slider PVC Int Ext. Custom 3-4 a 2 WOOD 4 sides", "0", winPMC.ContainingUnit.Width, 0, Data.PricingReturnCodes.NoRound, m_iPriceBookID)
                         ' Last block in the method. When it matches, its value is the final write
                         ' of the modifier in this call.
                         Dim fpctuallookupPricingDimreturn10 As Single = actuallookupPricingDimreturn10

@@ -19,7 +19,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim tmpValue1 As Single
             Dim tmpValue2 As Single
             tmpValue1 = tmpWidth
-            tmpValue2 = DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Embossed", "0", tmpWidth, 0, PricingReturnCodes.Success, m_iPriceBookID)
+            tmpValue2 = DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Embossed", "0", tmpWidth, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Embossed Garden Panel", tmpValue2)
             AddPricingHistory("Embossed Garden Panel", tmpValue2, iUnit, -1, -1, -1, "=", 37986, tmpValue1)
         End If
@@ -28,7 +28,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim tmpValue1 As Single
             Dim tmpValue2 As Single
             tmpValue1 = tmpWidth
-            tmpValue2 = DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Flat", "0", tmpWidth, 0, PricingReturnCodes.Success, m_iPriceBookID)
+            tmpValue2 = DataAccess.LookupPricingDim("Slider Ren S2 Garden Panel Flat", "0", tmpWidth, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Garden Panel", tmpValue2)
             AddPricingHistory("Garden Panel", tmpValue2, iUnit, -1, -1, -1, "=", 37987, tmpValue1)
         End If
@@ -58,7 +58,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim tmpValue1 As Single
             Dim tmpValue2 As Single
             tmpValue1 = tmpWidth
-            tmpValue2 = DataAccess.LookupPricingDim("Panel SL Ren S2 Garden Panel Embossed", "0", tmpWidth, 0, PricingReturnCodes.Success, m_iPriceBookID)
+            tmpValue2 = DataAccess.LookupPricingDim("Panel SL Ren S2 Garden Panel Embossed", "0", tmpWidth, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Embossed Garden Panel", tmpValue2)
             AddPricingHistory("Embossed Garden Panel", tmpValue2, iUnit, -1, -1, -1, "=", 60204, tmpValue1)
         End If
@@ -67,7 +67,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim tmpValue1 As Single
             Dim tmpValue2 As Single
             tmpValue1 = tmpWidth
-            tmpValue2 = DataAccess.LookupPricingDim("Panel SL Ren S2 Garden Panel Flat", "0", tmpWidth, 0, PricingReturnCodes.Success, m_iPriceBookID)
+            tmpValue2 = DataAccess.LookupPricingDim("Panel SL Ren S2 Garden Panel Flat", "0", tmpWidth, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Garden Panel", tmpValue2)
             AddPricingHistory("Garden Panel", tmpValue2, iUnit, -1, -1, -1, "=", 60203, tmpValue1)
         End If
@@ -222,7 +222,7 @@ Partial Public Class GeneratedScript_Pricing
             tmpValue1 = tmpWidth
             ' The price comes from the containing unit's width in the lookup table, not from
             ' the frame width answer used by the base price bands.
-            tmpValue2 = DataAccess.LookupPricingDim("Slider Renaissance Glass Option V-Groove", "0", tmpWidth, 0, PricingReturnCodes.Success, m_iPriceBookID)
+            tmpValue2 = DataAccess.LookupPricingDim("Slider Renaissance Glass Option V-Groove", "0", tmpWidth, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("V-Groove Glass", tmpValue2)
             AddPricingHistory("V-Groove Glass", tmpValue2, iUnit, -1, -1, -1, "=", 59608, tmpValue1)
         End If

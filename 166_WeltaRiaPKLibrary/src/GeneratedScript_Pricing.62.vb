@@ -46,7 +46,7 @@ Partial Public Class GeneratedScript_Pricing
         dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options LowE Argon", "0", dDimValue, 0.0F, priceDimResult, Me.m_iPriceBookID)
         Dim dAdded As Single = dPriceModValue
         winPMC.SetPriceModValue("Low E Argon Glass", dPriceModValue)
-        AddPricingHistory("Low E Argon Glass", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59780, dAdded, False)
+        AddPricingHistory("Low E Argon Glass", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 59780, dAdded, False)
       End If
     End If
 
@@ -66,7 +66,7 @@ Partial Public Class GeneratedScript_Pricing
         ' running total.
         dPriceModValue += winPMC.GetPriceModValue("Low E Argon Glass")
         winPMC.SetPriceModValue("Low E Argon Glass", dPriceModValue)
-        AddPricingHistory("Low E Argon Glass", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "+", 59781, dAdded, False)
+        AddPricingHistory("Low E Argon Glass", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "+", 59781, dAdded, False)
       End If
     End If
 
@@ -80,7 +80,7 @@ Partial Public Class GeneratedScript_Pricing
       dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options VGroove", "0", dDimValue, 0.0F, priceDimResult, Me.m_iPriceBookID)
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("V-Groove Glass", dPriceModValue)
-      AddPricingHistory("V-Groove Glass", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59782, dAdded, False)
+      AddPricingHistory("V-Groove Glass", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 59782, dAdded, False)
     End If
 
     ' Same "=" then "+" pairing as Low-E, so this must follow the exterior V-Groove block.
@@ -93,7 +93,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dAdded As Single = dPriceModValue
       dPriceModValue += winPMC.GetPriceModValue("V-Groove Glass")
       winPMC.SetPriceModValue("V-Groove Glass", dPriceModValue)
-      AddPricingHistory("V-Groove Glass", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "+", 59783, dAdded, False)
+      AddPricingHistory("V-Groove Glass", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "+", 59783, dAdded, False)
     End If
 
     ' Bronze and grey share one lookup table but keep separate price mod names. An answer
@@ -106,7 +106,7 @@ Partial Public Class GeneratedScript_Pricing
       dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey", "0", dDimValue, 0.0F, priceDimResult, Me.m_iPriceBookID)
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Bronze Glass", dPriceModValue)
-      AddPricingHistory("Bronze Glass", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59784, dAdded, False)
+      AddPricingHistory("Bronze Glass", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 59784, dAdded, False)
     End If
 
     ' Adds to the exterior bronze charge, so it must run after the block above.
@@ -119,7 +119,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dAdded As Single = dPriceModValue
       dPriceModValue += winPMC.GetPriceModValue("Bronze Glass")
       winPMC.SetPriceModValue("Bronze Glass", dPriceModValue)
-      AddPricingHistory("Bronze Glass", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "+", 59785, dAdded, False)
+      AddPricingHistory("Bronze Glass", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "+", 59785, dAdded, False)
     End If
 
     If Not String.IsNullOrEmpty(winProps.QV30_Glass_ExteriorPanelGlassTypeAnswer) AndAlso winProps.QV30_Glass_ExteriorPanelGlassTypeAnswer.IndexOf("grey", StringComparison.InvariantCultureIgnoreCase) >= 0 AndAlso IsVisible(winProps.Q30_Glass_ExteriorPanelGlassType) Then
@@ -130,7 +130,7 @@ Partial Public Class GeneratedScript_Pricing
       dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey", "0", dDimValue, 0.0F, priceDimResult, Me.m_iPriceBookID)
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Grey Glass", dPriceModValue)
-      AddPricingHistory("Grey Glass", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59786, dAdded, False)
+      AddPricingHistory("Grey Glass", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 59786, dAdded, False)
     End If
 
     ' Adds to the exterior grey charge, so it must run after the block above.
@@ -143,7 +143,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dAdded As Single = dPriceModValue
       dPriceModValue += winPMC.GetPriceModValue("Grey Glass")
       winPMC.SetPriceModValue("Grey Glass", dPriceModValue)
-      AddPricingHistory("Grey Glass", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "+", 59787, dAdded, False)
+      AddPricingHistory("Grey Glass", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "+", 59787, dAdded, False)
     End If
 
     ' The grille pattern charge is skipped for grille indexes 0, 6, 7, 8 and 10.
@@ -167,7 +167,7 @@ Partial Public Class GeneratedScript_Pricing
       dPriceModValue += 150
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Screen", dPriceModValue)
-      AddPricingHistory("Screen", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59799, dAdded, False)
+      AddPricingHistory("Screen", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 59799, dAdded, False)
     End If
 
     If winProps.QV35_Screen_ScreenMeshAnswer = "Aluminum Mesh" AndAlso IsVisible(winProps.Q35_Screen_ScreenMesh) Then
@@ -188,7 +188,7 @@ Partial Public Class GeneratedScript_Pricing
       dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Interior J 3 sides", "0", dDimValue, 0.0F, priceDimResult, Me.m_iPriceBookID)
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Interior PVC J Trim", dPriceModValue)
-      AddPricingHistory("Interior PVC J Trim", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59821, dAdded, False)
+      AddPricingHistory("Interior PVC J Trim", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 59821, dAdded, False)
     End If
 
     If winProps.QV14_Frame_InteriorPVCJTrim34Answer = "4 Sides" AndAlso IsVisible(winProps.Q14_Frame_InteriorPVCJTrim34) Then
@@ -199,7 +199,7 @@ Partial Public Class GeneratedScript_Pricing
       dPriceModValue = DataAccess.LookupPricingDim("Slider Luma Interior J 4 sides", "0", dDimValue, 0.0F, priceDimResult, Me.m_iPriceBookID)
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Interior PVC J Trim", dPriceModValue)
-      AddPricingHistory("Interior PVC J Trim", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59822, dAdded, False)
+      AddPricingHistory("Interior PVC J Trim", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 59822, dAdded, False)
     End If
 
     ' The doubled quote is VB's escape for an inch mark, so the text compared is 8 1/2" Extended
@@ -226,7 +226,7 @@ Partial Public Class GeneratedScript_Pricing
       dPriceModValue += 72
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Keylock", dPriceModValue)
-      AddPricingHistory("Keylock", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59824, dAdded, False)
+      AddPricingHistory("Keylock", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 59824, dAdded, False)
     End If
 
   End Sub
@@ -248,7 +248,7 @@ Partial Public Class GeneratedScript_Pricing
       dPriceModValue += 1344
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Base Price", dPriceModValue)
-      AddPricingHistory("Base Price", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59752, dAdded, False)
+      AddPricingHistory("Base Price", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 59752, dAdded, False)
     End If
 
     If winProps.DV9_FrameWidthValue > 58.25 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 70.125 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
@@ -257,7 +257,7 @@ Partial Public Class GeneratedScript_Pricing
       dPriceModValue += 1401
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Base Price", dPriceModValue)
-      AddPricingHistory("Base Price", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59756, dAdded, False)
+      AddPricingHistory("Base Price", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 59756, dAdded, False)
     End If
 
     If winProps.DV9_FrameWidthValue > 70.125 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 83.125 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
@@ -266,7 +266,7 @@ Partial Public Class GeneratedScript_Pricing
       dPriceModValue += 1525
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Base Price", dPriceModValue)
-      AddPricingHistory("Base Price", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59757, dAdded, False)
+      AddPricingHistory("Base Price", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 59757, dAdded, False)
     End If
 
     If winProps.DV9_FrameWidthValue > 83.125 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 94 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
@@ -275,7 +275,7 @@ Partial Public Class GeneratedScript_Pricing
       dPriceModValue += 1630
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Base Price", dPriceModValue)
-      AddPricingHistory("Base Price", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59758, dAdded, False)
+      AddPricingHistory("Base Price", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 59758, dAdded, False)
     End If
 
     If winProps.DV9_FrameWidthValue > 94 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 102.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
@@ -284,7 +284,7 @@ Partial Public Class GeneratedScript_Pricing
       dPriceModValue += 1906
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Base Price", dPriceModValue)
-      AddPricingHistory("Base Price", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59759, dAdded, False)
+      AddPricingHistory("Base Price", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 59759, dAdded, False)
     End If
 
     If winProps.DV9_FrameWidthValue > 102.375 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 121.875 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
@@ -293,7 +293,7 @@ Partial Public Class GeneratedScript_Pricing
       dPriceModValue += 2087
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Base Price", dPriceModValue)
-      AddPricingHistory("Base Price", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59760, dAdded, False)
+      AddPricingHistory("Base Price", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 59760, dAdded, False)
     End If
 
     If winProps.DV9_FrameWidthValue > 121.875 AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso winProps.DV9_FrameWidthValue <= 138.1875 AndAlso IsVisible(winProps.D9_FrameWidthFree) Then
@@ -302,7 +302,7 @@ Partial Public Class GeneratedScript_Pricing
       dPriceModValue += 2573
       Dim dAdded As Single = dPriceModValue
       winPMC.SetPriceModValue("Base Price", dPriceModValue)
-      AddPricingHistory("Base Price", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 59761, dAdded, False)
+      AddPricingHistory("Base Price", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 59761, dAdded, False)
     End If
 
     ' Jambs of 3 1/2" with exterior-set-only or interior-set-only single glazing pay 60% of the
@@ -317,7 +317,7 @@ Partial Public Class GeneratedScript_Pricing
       Dim dAdded As Single = dPriceModValue
       dPriceModValue *= winPMC.GetPriceModValue("Base Price")
       winPMC.SetPriceModValue("Base Price", dPriceModValue)
-      AddPricingHistory("Base Price", dPriceModValue, iUnit, -1, SubUnitTypes.None, -1, "x", 59778, dAdded, False)
+      AddPricingHistory("Base Price", dPriceModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 59778, dAdded, False)
     End If
 
   End Sub

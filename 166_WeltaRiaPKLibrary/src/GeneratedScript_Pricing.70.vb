@@ -31,7 +31,7 @@ Partial Public Class GeneratedScript_Pricing
             ' PriceAmt equals bpSum here, so the history gets the same amount twice. The number
             ' passed after "=" differs in every branch. A copied branch with an unchanged number
             ' would log the same number for two bands.
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61033, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61033, PriceAmt, False)
         End If
 
         ' The bands are not listed in width order; this block covers wider frames than the block
@@ -45,7 +45,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1296
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61036, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61036, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue > 59.375F AndAlso _
@@ -55,7 +55,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1700
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61035, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61035, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue > 83.375F AndAlso _
@@ -65,7 +65,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1919
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61037, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61037, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue > 94.25F AndAlso _
@@ -75,7 +75,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 2271
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61038, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61038, PriceAmt, False)
         End If
 
         ' Top band. A wider frame matches nothing in this method.
@@ -86,7 +86,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 2538
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61032, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61032, PriceAmt, False)
         End If
 
     End Sub
@@ -141,7 +141,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1726
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61240, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61240, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue = 70.375F AndAlso _
@@ -151,7 +151,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1925
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61243, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61243, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue = 59.375F AndAlso _
@@ -161,7 +161,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1742
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61244, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61244, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue = 70.375F AndAlso _
@@ -171,7 +171,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1941
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61245, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61245, PriceAmt, False)
         End If
 
     End Sub
@@ -197,7 +197,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1750
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61046, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61046, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue = 70.375F AndAlso _
@@ -207,7 +207,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1949
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61047, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61047, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue = 59.375F AndAlso _
@@ -217,7 +217,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1766
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61130, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61130, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue = 70.375F AndAlso _
@@ -227,7 +227,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1965
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61131, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61131, PriceAmt, False)
         End If
 
     End Sub
@@ -311,7 +311,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 748
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 62700, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 62700, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue > 59.375F AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso _
@@ -321,7 +321,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 804
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61055, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61055, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue > 70.375F AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso _
@@ -331,7 +331,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1588
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61056, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61056, PriceAmt, False)
         End If
 
     End Sub
@@ -357,7 +357,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 736
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 62703, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 62703, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue > 59.375F AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso _
@@ -367,7 +367,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 804
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 62706, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 62706, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue > 70.375F AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso _
@@ -377,7 +377,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1124
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61060, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61060, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue > 83.375F AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso _
@@ -387,7 +387,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1662
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61068, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61068, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue > 94.25F AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso _
@@ -397,7 +397,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1588
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61069, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61069, PriceAmt, False)
         End If
 
         ' Top band, with 123.625 included. A wider frame gets no base price from this table.
@@ -408,7 +408,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1742
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61070, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61070, PriceAmt, False)
         End If
 
     End Sub
@@ -433,7 +433,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 772
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61064, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61064, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue > 59.375F AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso _
@@ -443,7 +443,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 831
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61066, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61066, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue > 70.375F AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso _
@@ -453,7 +453,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1124
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61067, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61067, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue > 83.375F AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso _
@@ -463,7 +463,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1662
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61061, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61061, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue > 94.25F AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso _
@@ -473,7 +473,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1588
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61062, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61062, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue > 104.1875F AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso _
@@ -483,7 +483,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1742
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61063, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61063, PriceAmt, False)
         End If
 
     End Sub
@@ -538,7 +538,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 780
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61071, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61071, PriceAmt, False)
         End If
 
         If winProps.DV9_FrameWidthValue > 59.375F AndAlso IsVisible(winProps.D9_FrameWidthFree) AndAlso _
@@ -548,7 +548,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 842
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61074, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61074, PriceAmt, False)
         End If
 
         ' Example: a width of 90 gives 1628. Above 104.1875 nothing matches.
@@ -559,7 +559,7 @@ Partial Public Class GeneratedScript_Pricing
             bpSum += 1628
             PriceAmt = bpSum
             winPMC.SetPriceModValue("Base Price", bpSum)
-            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSet, -1, "=", 61075, PriceAmt, False)
+            AddPricingHistory("Base Price", bpSum, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61075, PriceAmt, False)
         End If
 
     End Sub

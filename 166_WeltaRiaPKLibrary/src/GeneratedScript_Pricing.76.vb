@@ -226,7 +226,7 @@ Partial Public Class GeneratedScript_Pricing
             ' The number before the context value differs in each history call. It ties that entry
             ' to its pricing rule, so copying a block without changing it would log two steps as
             ' one rule.
-            Call AddPricingHistory("Base Price", dModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 36208, dModContextValue, False)
+            Call AddPricingHistory("Base Price", dModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 36208, dModContextValue, False)
         End If
 
         ' The second test covers the same band, so this block depends on frame height alone. For
@@ -243,7 +243,7 @@ Partial Public Class GeneratedScript_Pricing
             dModValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Sandblast", "0", dModContextValue, 0, retMethodCode, m_iPriceBookID)
             dModContextValue = dModValue
             winPMC.SetPriceModValue("Grey Glass", dModValue)
-            Call AddPricingHistory("Grey Glass", dModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 62504, dModContextValue, False)
+            Call AddPricingHistory("Grey Glass", dModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 62504, dModContextValue, False)
         End If
 
         ' The bands are half-open. A height of exactly 12 falls here and uses the H12 book, not
@@ -287,7 +287,7 @@ Partial Public Class GeneratedScript_Pricing
             dModValue_X2 = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Base Price 4-5 H12", "0", dModContextValue_X2, 0, retMethodCode, m_iPriceBookID)
             dModContextValue_X2 = dModValue_X2
             winPMC.SetPriceModValue("Base Price", dModValue_X2)
-            Call AddPricingHistory("Base Price", dModValue_X2, iUnit, -1, SubUnitTypes.None, -1, "=", 36210, dModContextValue_X2, False)
+            Call AddPricingHistory("Base Price", dModValue_X2, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 36210, dModContextValue_X2, False)
         End If
 
         bConditionResult = winProps.DV8_FrameHeightValue < 28 AndAlso winProps.DV8_FrameHeightValue >= 20
@@ -327,7 +327,7 @@ Partial Public Class GeneratedScript_Pricing
             dModValue_X3 = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Base Price 4-5 H20", "0", dModContextValue_X3, 0, retMethodCode, m_iPriceBookID)
             dModContextValue_X3 = dModValue_X3
             winPMC.SetPriceModValue("Base Price", dModValue_X3)
-            Call AddPricingHistory("Base Price", dModValue_X3, iUnit, -1, SubUnitTypes.None, -1, "=", 36211, dModContextValue_X3, False)
+            Call AddPricingHistory("Base Price", dModValue_X3, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 36211, dModContextValue_X3, False)
         End If
 
         ' The top band includes 36, while the bands below it exclude their upper edge. A height of
@@ -369,7 +369,7 @@ Partial Public Class GeneratedScript_Pricing
             dModValue_X4 = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Base Price 4-5 H28", "0", dModContextValue_X4, 0, retMethodCode, m_iPriceBookID)
             dModContextValue_X4 = dModValue_X4
             winPMC.SetPriceModValue("Base Price", dModValue_X4)
-            Call AddPricingHistory("Base Price", dModValue_X4, iUnit, -1, SubUnitTypes.None, -1, "=", 62490, dModContextValue_X4, False)
+            Call AddPricingHistory("Base Price", dModValue_X4, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 62490, dModContextValue_X4, False)
         End If
 
         ' The band has no lower bound, unlike the 4-5 band at 164. A height of 5 with a 6 5/8 jamb
@@ -432,7 +432,7 @@ Partial Public Class GeneratedScript_Pricing
             dModValue_X5 = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Base Price 6-7", "0", dModContextValue_X5, 0, retMethodCode, m_iPriceBookID)
             dModContextValue_X5 = dModValue_X5
             winPMC.SetPriceModValue("Base Price", dModValue_X5)
-            Call AddPricingHistory("Base Price", dModValue_X5, iUnit, -1, SubUnitTypes.None, -1, "=", 36209, dModContextValue_X5, False)
+            Call AddPricingHistory("Base Price", dModValue_X5, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 36209, dModContextValue_X5, False)
         End If
 
         bConditionResult = winProps.DV8_FrameHeightValue < 20 AndAlso winProps.DV8_FrameHeightValue >= 12
@@ -488,7 +488,7 @@ Partial Public Class GeneratedScript_Pricing
             dModValue_X6 = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Base Price 6-7 H12", "0", dModContextValue_X6, 0, retMethodCode, m_iPriceBookID)
             dModContextValue_X6 = dModValue_X6
             winPMC.SetPriceModValue("Base Price", dModValue_X6)
-            Call AddPricingHistory("Base Price", dModValue_X6, iUnit, -1, SubUnitTypes.None, -1, "=", 36212, dModContextValue_X6, False)
+            Call AddPricingHistory("Base Price", dModValue_X6, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 36212, dModContextValue_X6, False)
         End If
 
         bConditionResult = winProps.DV8_FrameHeightValue < 28 AndAlso winProps.DV8_FrameHeightValue >= 20
@@ -544,7 +544,7 @@ Partial Public Class GeneratedScript_Pricing
             dModValue_X7 = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Base Price 6-7 H20", "0", dModContextValue_X7, 0, retMethodCode, m_iPriceBookID)
             dModContextValue_X7 = dModValue_X7
             winPMC.SetPriceModValue("Base Price", dModValue_X7)
-            Call AddPricingHistory("Base Price", dModValue_X7, iUnit, -1, SubUnitTypes.None, -1, "=", 36226, dModContextValue_X7, False)
+            Call AddPricingHistory("Base Price", dModValue_X7, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 36226, dModContextValue_X7, False)
         End If
 
         bConditionResult = winProps.DV8_FrameHeightValue <= 36 AndAlso winProps.DV8_FrameHeightValue >= 28
@@ -600,7 +600,7 @@ Partial Public Class GeneratedScript_Pricing
             dModValue_X8 = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Base Price 6-7 H28", "0", dModContextValue_X8, 0, retMethodCode, m_iPriceBookID)
             dModContextValue_X8 = dModValue_X8
             winPMC.SetPriceModValue("Base Price", dModValue_X8)
-            Call AddPricingHistory("Base Price", dModValue_X8, iUnit, -1, SubUnitTypes.None, -1, "=", 62491, dModContextValue_X8, False)
+            Call AddPricingHistory("Base Price", dModValue_X8, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 62491, dModContextValue_X8, False)
         End If
 
         Dim bIsQ15Visible As Boolean
@@ -628,7 +628,7 @@ Partial Public Class GeneratedScript_Pricing
             dModContextValue += 999998
             dModValue = dModContextValue
             winPMC.SetPriceModValue("Interior Capping", dModValue)
-            Call AddPricingHistory("Interior Capping", dModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 62575, dModContextValue, False)
+            Call AddPricingHistory("Interior Capping", dModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 62575, dModContextValue, False)
         End If
 
         Dim bIsQ32Visible As Boolean
@@ -671,7 +671,7 @@ Partial Public Class GeneratedScript_Pricing
             dModContextValue += 999998
             dModValue = dModContextValue
             winPMC.SetPriceModValue("Exterior Capping", dModValue)
-            Call AddPricingHistory("Exterior Capping", dModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 62576, dModContextValue, False)
+            Call AddPricingHistory("Exterior Capping", dModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 62576, dModContextValue, False)
         End If
 
         bIsQ15Visible = IsVisible(winProps.Q15_Frame_InteriorFrameMaterial)
@@ -693,7 +693,7 @@ Partial Public Class GeneratedScript_Pricing
             dModValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Interior Capping Wood", "0", dModContextValue, 0, retMethodCode, m_iPriceBookID)
             dModContextValue = dModValue
             winPMC.SetPriceModValue("Interior Capping", dModValue)
-            Call AddPricingHistory("Interior Capping", dModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 62556, dModContextValue, False)
+            Call AddPricingHistory("Interior Capping", dModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 62556, dModContextValue, False)
         End If
 
         bIsQ32Visible = IsVisible(winProps.Q32_Frame_ExteriorFrameMaterial)
@@ -718,7 +718,7 @@ Partial Public Class GeneratedScript_Pricing
             dModValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Exterior Capping PVC", "0", dModContextValue, 0, retMethodCode, m_iPriceBookID)
             dModContextValue = dModValue
             winPMC.SetPriceModValue("Exterior Capping", dModValue)
-            Call AddPricingHistory("Exterior Capping", dModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 62572, dModContextValue, False)
+            Call AddPricingHistory("Exterior Capping", dModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 62572, dModContextValue, False)
         End If
 
         bIsQ32Visible = IsVisible(winProps.Q32_Frame_ExteriorFrameMaterial)
@@ -741,7 +741,7 @@ Partial Public Class GeneratedScript_Pricing
             dModValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Transom Rect Exterior Capping Aluminum", "0", dModContextValue, 0, retMethodCode, m_iPriceBookID)
             dModContextValue = dModValue
             winPMC.SetPriceModValue("Exterior Capping", dModValue)
-            Call AddPricingHistory("Exterior Capping", dModValue, iUnit, -1, SubUnitTypes.None, -1, "=", 62573, dModContextValue, False)
+            Call AddPricingHistory("Exterior Capping", dModValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 62573, dModContextValue, False)
         End If
     End Sub
 End Class

@@ -408,7 +408,7 @@ Partial Public Class GeneratedScript_Pricing
 				' The unit width is the lookup key; the same variable then holds the returned
 				' surcharge.
 				strLookup = winPMC.ContainingUnit.Width
-				prcReturnCode = PricingReturnCodes.Success
+				prcReturnCode = PricingReturnCodes.NoRound
 				' The price-book ID selects which book the width is looked up in.
 				strLookup = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Slider 2plus2 Glass Option LowE Argon", "0", strLookup, 0, prcReturnCode, m_iPriceBookID)
 
@@ -429,7 +429,7 @@ Partial Public Class GeneratedScript_Pricing
 				Dim dblPreMultValue, strLookup As Single
 				
 				strLookup = winPMC.ContainingUnit.Width
-				prcReturnCode = PricingReturnCodes.Success
+				prcReturnCode = PricingReturnCodes.NoRound
 				strLookup = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Slider 2plus2 Glass Option LowE Argon", "0", strLookup, 0, prcReturnCode, m_iPriceBookID)
 
 				dblPreMultValue = strLookup
@@ -463,7 +463,7 @@ Partial Public Class GeneratedScript_Pricing
 				Dim dblPreMultValue, strLookup As Single
 				
 				strLookup = winPMC.ContainingUnit.Width
-				prcReturnCode = PricingReturnCodes.Success
+				prcReturnCode = PricingReturnCodes.NoRound
 				' Same rules as the routine above, but read from the "Quad" table.
 				strLookup = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Slider 2plus2 Glass Option LowE Argon Quad", "0", strLookup, 0, prcReturnCode, m_iPriceBookID)
 
@@ -482,7 +482,7 @@ Partial Public Class GeneratedScript_Pricing
 				Dim dblPreMultValue, strLookup As Single
 				
 				strLookup = winPMC.ContainingUnit.Width
-				prcReturnCode = PricingReturnCodes.Success
+				prcReturnCode = PricingReturnCodes.NoRound
 				strLookup = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Slider 2plus2 Glass Option LowE Argon Quad", "0", strLookup, 0, prcReturnCode, m_iPriceBookID)
 
 				dblPreMultValue = strLookup

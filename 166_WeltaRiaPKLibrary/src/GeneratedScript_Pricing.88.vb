@@ -54,7 +54,7 @@ Partial Public Class GeneratedScript_Pricing
             ' width.
             fDeduct = fValue
             winPMC.SetPriceModValue("Interior Frame Extension", fValue)
-            AddPricingHistory("Interior Frame Extension", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 65101, fDeduct, False)
+            AddPricingHistory("Interior Frame Extension", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 65101, fDeduct, False)
         End If
 
 
@@ -70,7 +70,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Slider PVC Int Ext. Custom 3-4 a 2 WOOD 4 sides", "0", fDeduct, 0, PricingReturnCodes.Secondary, m_iPriceBookID)
             fDeduct = fValue
             winPMC.SetPriceModValue("Interior Frame Extension", fValue)
-            AddPricingHistory("Interior Frame Extension", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 65100, fDeduct, False)
+            AddPricingHistory("Interior Frame Extension", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 65100, fDeduct, False)
         End If
 
 
@@ -86,7 +86,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Slider PVC Int Ext. Custom 2 to 12 3 sides", "0", fDeduct, 0, PricingReturnCodes.Secondary, m_iPriceBookID)
             fDeduct = fValue
             winPMC.SetPriceModValue("Interior Frame Extension", fValue)
-            AddPricingHistory("Interior Frame Extension", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 65106, fDeduct, False)
+            AddPricingHistory("Interior Frame Extension", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 65106, fDeduct, False)
         End If
 
 
@@ -100,7 +100,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Slider PVC Int Ext. Custom 2 to 12 4 sides", "0", fDeduct, 0, PricingReturnCodes.Secondary, m_iPriceBookID)
             fDeduct = fValue
             winPMC.SetPriceModValue("Interior Frame Extension", fValue)
-            AddPricingHistory("Interior Frame Extension", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 65105, fDeduct, False)
+            AddPricingHistory("Interior Frame Extension", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 65105, fDeduct, False)
         End If
 
 
@@ -119,7 +119,7 @@ Partial Public Class GeneratedScript_Pricing
             fDeduct = fDeduct + 402
             fValue = fDeduct
             winPMC.SetPriceModValue("Keylock", fValue)
-            AddPricingHistory("Keylock", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 63603, fDeduct, False)
+            AddPricingHistory("Keylock", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 63603, fDeduct, False)
         End If
 
 
@@ -131,7 +131,7 @@ Partial Public Class GeneratedScript_Pricing
             fDeduct = winPMC.GetPriceModValue("Keylock")
             fDeduct = fDeduct / fValue
             winPMC.SetPriceModValue("Keylock", fDeduct)
-            AddPricingHistory("Keylock", fDeduct, iUnit, -1, SubUnitTypes.None, -1, "/", 81942, fValue, False)
+            AddPricingHistory("Keylock", fDeduct, iUnit, -1, SubUnitTypes.NotSpecified, -1, "/", 81942, fValue, False)
         End If
 
 
@@ -140,7 +140,7 @@ Partial Public Class GeneratedScript_Pricing
             fDeduct = fDeduct + 51
             fValue = fDeduct
             winPMC.SetPriceModValue("Keyed Alike Price", fValue)
-            AddPricingHistory("Keyed Alike Price", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 66124, fDeduct, False)
+            AddPricingHistory("Keyed Alike Price", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 66124, fDeduct, False)
         End If
 
 
@@ -149,7 +149,7 @@ Partial Public Class GeneratedScript_Pricing
             fDeduct = fDeduct + 64
             fValue = fDeduct
             winPMC.SetPriceModValue("Sash Lock", fValue)
-            AddPricingHistory("Sash Lock", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 71731, fDeduct, False)
+            AddPricingHistory("Sash Lock", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 71731, fDeduct, False)
         End If
 
 
@@ -159,7 +159,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue = fDeduct
             fDeduct = fDeduct * winPMC.GetPriceModValue("Sash Lock")
             winPMC.SetPriceModValue("Sash Lock", fDeduct)
-            AddPricingHistory("Sash Lock", fDeduct, iUnit, -1, SubUnitTypes.None, -1, "x", 79765, fValue, False)
+            AddPricingHistory("Sash Lock", fDeduct, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 79765, fValue, False)
         End If
 
 
@@ -170,7 +170,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Slider Luma Anodized Sill Extension", "0", fDeduct, 0, PricingReturnCodes.Secondary, m_iPriceBookID)
             fDeduct = fValue
             winPMC.SetPriceModValue("Sill Extension", fValue)
-            AddPricingHistory("Sill Extension", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 85185, fDeduct, False)
+            AddPricingHistory("Sill Extension", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 85185, fDeduct, False)
         End If
 
 
@@ -181,7 +181,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Slider PVC Brickmould REG", "0", fDeduct, 0, PricingReturnCodes.Secondary, m_iPriceBookID)
             fDeduct = fValue
             winPMC.SetPriceModValue("Brickmould", fValue)
-            AddPricingHistory("Brickmould", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 79385, fDeduct, False)
+            AddPricingHistory("Brickmould", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79385, fDeduct, False)
         End If
 
 
@@ -191,7 +191,7 @@ Partial Public Class GeneratedScript_Pricing
             fValue = DirectCast(Me, VSAPKLibrary).DataAccess.LookupPricingDim("Slider PVC Brickmould NF or J", "0", fDeduct, 0, PricingReturnCodes.Secondary, m_iPriceBookID)
             fDeduct = fValue
             winPMC.SetPriceModValue("Brickmould", fValue)
-            AddPricingHistory("Brickmould", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 79387, fDeduct, False)
+            AddPricingHistory("Brickmould", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79387, fDeduct, False)
         End If
 
 
@@ -201,7 +201,7 @@ Partial Public Class GeneratedScript_Pricing
             fDeduct = fDeduct + 999
             fValue = fDeduct
             winPMC.SetPriceModValue("Annodized Exterior", fValue)
-            AddPricingHistory("Annodized Exterior", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 85331, fDeduct, False)
+            AddPricingHistory("Annodized Exterior", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 85331, fDeduct, False)
         End If
 
 
@@ -210,7 +210,7 @@ Partial Public Class GeneratedScript_Pricing
             fDeduct = fDeduct + 999
             fValue = fDeduct
             winPMC.SetPriceModValue("Annodized Interior", fValue)
-            AddPricingHistory("Annodized Interior", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 85332, fDeduct, False)
+            AddPricingHistory("Annodized Interior", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 85332, fDeduct, False)
         End If
 
 
@@ -224,7 +224,7 @@ Partial Public Class GeneratedScript_Pricing
             fDeduct = fDeduct + -145
             fValue = fDeduct
             winPMC.SetPriceModValue("Screen", fValue)
-            AddPricingHistory("Screen", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 82843, fDeduct, False)
+            AddPricingHistory("Screen", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 82843, fDeduct, False)
         End If
 
 
@@ -234,7 +234,7 @@ Partial Public Class GeneratedScript_Pricing
             fDeduct = fDeduct + -289
             fValue = fDeduct
             winPMC.SetPriceModValue("Screen", fValue)
-            AddPricingHistory("Screen", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 82842, fDeduct, False)
+            AddPricingHistory("Screen", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 82842, fDeduct, False)
         End If
 
 
@@ -245,7 +245,7 @@ Partial Public Class GeneratedScript_Pricing
             fDeduct = fDeduct + 61
             fValue = fDeduct
             winPMC.SetPriceModValue("Handle installation", fValue)
-            AddPricingHistory("Handle installation", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 76830, fDeduct, False)
+            AddPricingHistory("Handle installation", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 76830, fDeduct, False)
         End If
 
 
@@ -257,7 +257,7 @@ Partial Public Class GeneratedScript_Pricing
             fDeduct = fDeduct + 230
             fValue = fDeduct
             winPMC.SetPriceModValue("Cut Handle", fValue)
-            AddPricingHistory("Cut Handle", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 88217, fDeduct, False)
+            AddPricingHistory("Cut Handle", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 88217, fDeduct, False)
         End If
 
 
@@ -267,7 +267,7 @@ Partial Public Class GeneratedScript_Pricing
             fDeduct = fDeduct + 115
             fValue = fDeduct
             winPMC.SetPriceModValue("Cut Handle", fValue)
-            AddPricingHistory("Cut Handle", fValue, iUnit, -1, SubUnitTypes.None, -1, "=", 88218, fDeduct, False)
+            AddPricingHistory("Cut Handle", fValue, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 88218, fDeduct, False)
         End If
 
 

@@ -34,7 +34,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim fValue, fBasePrice As Single
 
             fValue = winPMC.ContainingUnit.Width
-            fBasePrice = DataAccess.LookupPricingDim("2023 LUMA Quad Doors Base Price TT 610", "0", fValue, 0, PricingReturnCodes.Success, m_iPriceBookID)
+            fBasePrice = DataAccess.LookupPricingDim("2023 LUMA Quad Doors Base Price TT 610", "0", fValue, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             'Set Price to fBasePrice.
             winPMC.SetPriceModValue("Base Price", fBasePrice) 'BASE PRICE
             AddPricingHistory("Base Price", fBasePrice, iUnit, -1, -1, -1, "=", 90073, fValue, False)
@@ -44,7 +44,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim fValue, fBasePrice As Single
 
             fValue = winPMC.ContainingUnit.Width
-            fBasePrice = DataAccess.LookupPricingDim("2023 LUMA Quad Doors Base Price TT 80", "0", fValue, 0, PricingReturnCodes.Success, m_iPriceBookID)
+            fBasePrice = DataAccess.LookupPricingDim("2023 LUMA Quad Doors Base Price TT 80", "0", fValue, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             'Set Price to fBasePrice.
             winPMC.SetPriceModValue("Base Price", fBasePrice) 'BASE PRICE
             AddPricingHistory("Base Price", fBasePrice, iUnit, -1, -1, -1, "=", 90074, fValue, False)
@@ -208,7 +208,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim fValue, fBasePrice As Single
 
             fValue = winPMC.ContainingUnit.Width
-            fBasePrice = DataAccess.LookupPricingDim("Slider Luma Glass Options LowE Argon Double", "0", fValue, 0, PricingReturnCodes.Success, m_iPriceBookID)
+            fBasePrice = DataAccess.LookupPricingDim("Slider Luma Glass Options LowE Argon Double", "0", fValue, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             'Set Price to fBasePrice.
             winPMC.SetPriceModValue("Low E Argon Glass", fBasePrice) 'Low E Argon Glass
             AddPricingHistory("Low E Argon Glass", fBasePrice, iUnit, -1, -1, -1, "=", 63571, fValue, False)
@@ -218,7 +218,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim fValue, fBasePrice As Single
 
             fValue = winPMC.ContainingUnit.Width
-            fBasePrice = DataAccess.LookupPricingDim("Slider Luma Glass Options LowE Argon Double", "0", fValue, 0, PricingReturnCodes.Success, m_iPriceBookID)
+            fBasePrice = DataAccess.LookupPricingDim("Slider Luma Glass Options LowE Argon Double", "0", fValue, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             'Set Price to fBasePrice.
             fBasePrice += winPMC.GetPriceModValue("Low E Argon Glass") 'Low E Argon Glass
             winPMC.SetPriceModValue("Low E Argon Glass", fBasePrice) 'Low E Argon Glass
@@ -238,7 +238,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim fValue, fBasePrice As Single
 
             fValue = winPMC.ContainingUnit.Width
-            fBasePrice = DataAccess.LookupPricingDim("Slider Luma Glass Options VGroove Dbl", "0", fValue, 0, PricingReturnCodes.Success, m_iPriceBookID)
+            fBasePrice = DataAccess.LookupPricingDim("Slider Luma Glass Options VGroove Dbl", "0", fValue, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             'Set Price to fBasePrice.
             winPMC.SetPriceModValue("V-Groove Glass", fBasePrice) 'V-Groove Glass
             AddPricingHistory("V-Groove Glass", fBasePrice, iUnit, -1, -1, -1, "=", 63573, fValue, False)
@@ -248,7 +248,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim fValue, fBasePrice As Single
 
             fValue = winPMC.ContainingUnit.Width
-            fBasePrice = DataAccess.LookupPricingDim("Slider Luma Glass Options VGroove Dbl", "0", fValue, 0, PricingReturnCodes.Success, m_iPriceBookID)
+            fBasePrice = DataAccess.LookupPricingDim("Slider Luma Glass Options VGroove Dbl", "0", fValue, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             'Set Price to fBasePrice.
             fBasePrice += winPMC.GetPriceModValue("V-Groove Glass") 'V-Groove Glass
             winPMC.SetPriceModValue("V-Groove Glass", fBasePrice) 'V-Groove Glass
@@ -259,7 +259,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim fValue, fBasePrice As Single
 
             fValue = winPMC.ContainingUnit.Width
-            fBasePrice = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey dbl", "0", fValue, 0, PricingReturnCodes.Success, m_iPriceBookID)
+            fBasePrice = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey dbl", "0", fValue, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             'Set Price to fBasePrice.
             winPMC.SetPriceModValue("Bronze Glass", fBasePrice) 'Bronze Glass
             AddPricingHistory("Bronze Glass", fBasePrice, iUnit, -1, -1, -1, "=", 63575, fValue, False)
@@ -269,7 +269,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim fValue, fBasePrice As Single
 
             fValue = winPMC.ContainingUnit.Width
-            fBasePrice = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey dbl", "0", fValue, 0, PricingReturnCodes.Success, m_iPriceBookID)
+            fBasePrice = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey dbl", "0", fValue, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             'Set Price to fBasePrice.
             fBasePrice += winPMC.GetPriceModValue("Bronze Glass") 'Bronze Glass
             winPMC.SetPriceModValue("Bronze Glass", fBasePrice) 'Bronze Glass
@@ -280,7 +280,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim fValue, fBasePrice As Single
 
             fValue = winPMC.ContainingUnit.Width
-            fBasePrice = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey dbl", "0", fValue, 0, PricingReturnCodes.Success, m_iPriceBookID)
+            fBasePrice = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey dbl", "0", fValue, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             'Set Price to fBasePrice.
             winPMC.SetPriceModValue("Grey Glass", fBasePrice) 'Grey Glass
             AddPricingHistory("Grey Glass", fBasePrice, iUnit, -1, -1, -1, "=", 63577, fValue, False)
@@ -290,7 +290,7 @@ Partial Public Class GeneratedScript_Pricing
             Dim fValue, fBasePrice As Single
 
             fValue = winPMC.ContainingUnit.Width
-            fBasePrice = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey dbl", "0", fValue, 0, PricingReturnCodes.Success, m_iPriceBookID)
+            fBasePrice = DataAccess.LookupPricingDim("Slider Luma Glass Options Bronze Or Grey dbl", "0", fValue, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             'Set Price to fBasePrice.
             fBasePrice += winPMC.GetPriceModValue("Grey Glass") 'Grey Glass
             winPMC.SetPriceModValue("Grey Glass", fBasePrice) 'Grey Glass

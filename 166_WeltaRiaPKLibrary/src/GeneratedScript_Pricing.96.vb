@@ -14,7 +14,7 @@ Partial Public Class GeneratedScript_Pricing
 			fPrice = 0.0F
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("Low E Argon Glass", fPrice)
-			AddPricingHistory("Low E Argon Glass", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 63832, fLastValue)
+			AddPricingHistory("Low E Argon Glass", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 63832, fLastValue)
 		End If
 		' The null-or-empty test must come before IndexOf, which would throw on Nothing. The Low-E
 		' match is case-insensitive and may sit anywhere in the answer. The exact V-Groove answer
@@ -26,7 +26,7 @@ Partial Public Class GeneratedScript_Pricing
 				fPrice = DataAccess.LookupPricingDim("Slider Ren S2 Glass Option Low E", "0", fPrice, 0.0F, , m_iPriceBookID)
 				fLastValue = fPrice
 				winPMC.SetPriceModValue("Low E Argon Glass", fPrice)
-				AddPricingHistory("Low E Argon Glass", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 63833, fLastValue)
+				AddPricingHistory("Low E Argon Glass", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 63833, fLastValue)
 			End If
 		End If
 		' TMS2 units in series 5 or 21 without a center operating panel use the triple table, and
@@ -37,7 +37,7 @@ Partial Public Class GeneratedScript_Pricing
 			fPrice = DataAccess.LookupPricingDim("Slider Ren S2 Glass Option Low E triple", "0", fPrice, 0.0F, , m_iPriceBookID)
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("Low E Argon Glass", fPrice)
-			AddPricingHistory("Low E Argon Glass", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 65083, fLastValue)
+			AddPricingHistory("Low E Argon Glass", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 65083, fLastValue)
 		End If
 		' Covers Center Panel Operating Left or Right in series 5 and 21, and each case needs the
 		' operating panel question to be visible.
@@ -46,7 +46,7 @@ Partial Public Class GeneratedScript_Pricing
 			fPrice = DataAccess.LookupPricingDim("Slider Ren S2 Glass Option Low E triple OXO", "0", fPrice, 0.0F, , m_iPriceBookID)
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("Low E Argon Glass", fPrice)
-			AddPricingHistory("Low E Argon Glass", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 76183, fLastValue)
+			AddPricingHistory("Low E Argon Glass", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 76183, fLastValue)
 		End If
 		' TFS2 in series 5 or 21 is priced from the V-Groove Quad table but is still recorded
 		' under the Low E Argon Glass mod.
@@ -55,7 +55,7 @@ Partial Public Class GeneratedScript_Pricing
 			fPrice = DataAccess.LookupPricingDim("Slider Renaissance Glass Option V-Groove Quad", "0", fPrice, 0.0F, , m_iPriceBookID)
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("Low E Argon Glass", fPrice)
-			AddPricingHistory("Low E Argon Glass", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 66214, fLastValue)
+			AddPricingHistory("Low E Argon Glass", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 66214, fLastValue)
 		End If
 		' Runs last, so it overrides any lookup above. AndAlso binds before OrElse, so series 6 is
 		' always zeroed. Series 5 above 81.1875 and series 21 above 81.5 frame height are zeroed
@@ -64,7 +64,7 @@ Partial Public Class GeneratedScript_Pricing
 			fPrice = 0.0F
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("Low E Argon Glass", fPrice)
-			AddPricingHistory("Low E Argon Glass", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 65463, fLastValue)
+			AddPricingHistory("Low E Argon Glass", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 65463, fLastValue)
 		End If
 	End Sub
 
@@ -79,12 +79,12 @@ Partial Public Class GeneratedScript_Pricing
 			fPrice = fPrice + 999998
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("LowE-Plus Glass - Non-Stock", fPrice)
-			AddPricingHistory("LowE-Plus Glass - Non-Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 85932, fLastValue)
+			AddPricingHistory("LowE-Plus Glass - Non-Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 85932, fLastValue)
 			fPrice = 0.0F
 			fPrice = fPrice + 999998
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("LowE-Plus Glass - Stock", fPrice)
-			AddPricingHistory("LowE-Plus Glass - Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 85933, fLastValue)
+			AddPricingHistory("LowE-Plus Glass - Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 85933, fLastValue)
 		End If
 		' AndAlso binds tighter than OrElse, so each series is its own clause, and series 2 also
 		' needs the visible door model "Prima". The double and triple answers exclude each other,
@@ -124,7 +124,7 @@ Partial Public Class GeneratedScript_Pricing
 			fLastValue = fPrice
 			fPrice = fPrice * winPMC.GetPriceModValue("LowE-Plus Glass - Non-Stock")
 			winPMC.SetPriceModValue("LowE-Plus Glass - Non-Stock", fPrice)
-			AddPricingHistory("LowE-Plus Glass - Non-Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "x", 85929, fLastValue)
+			AddPricingHistory("LowE-Plus Glass - Non-Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "x", 85929, fLastValue)
 		End If
 		' The custom condition is evaluated at most once per window, because the flag is cleared
 		' straight after the call.
@@ -139,7 +139,7 @@ Partial Public Class GeneratedScript_Pricing
 			fPrice = 0.0F
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("LowE-Plus Glass - Non-Stock", fPrice)
-			AddPricingHistory("LowE-Plus Glass - Non-Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 85930, fLastValue)
+			AddPricingHistory("LowE-Plus Glass - Non-Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 85930, fLastValue)
 		End If
 		' Never calls the condition again, since the block above always clears the flag first.
 		If winProps.CFNotSet_IsIGLOOStockSize Then
@@ -150,7 +150,7 @@ Partial Public Class GeneratedScript_Pricing
 			fPrice = 0.0F
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("LowE-Plus Glass - Stock", fPrice)
-			AddPricingHistory("LowE-Plus Glass - Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 85931, fLastValue)
+			AddPricingHistory("LowE-Plus Glass - Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 85931, fLastValue)
 		End If
 	End Sub
 
@@ -185,24 +185,24 @@ Partial Public Class GeneratedScript_Pricing
 			fPrice = fPrice + 505
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("LowE-Plus Glass - Stock", fPrice)
-			AddPricingHistory("LowE-Plus Glass - Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 85878, fLastValue)
+			AddPricingHistory("LowE-Plus Glass - Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 85878, fLastValue)
 			fPrice = 0.0F
 			fPrice = fPrice + 505
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("LowE-Plus Glass - Non-Stock", fPrice)
-			AddPricingHistory("LowE-Plus Glass - Non-Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 85909, fLastValue)
+			AddPricingHistory("LowE-Plus Glass - Non-Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 85909, fLastValue)
 		End If
 		If winProps.DV24_FrameHeightValue > 81.1875F AndAlso IsVisible(winProps.D24_FrameHeightFree) Then
 			fPrice = 0.0F
 			fPrice = fPrice + 662
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("LowE-Plus Glass - Stock", fPrice)
-			AddPricingHistory("LowE-Plus Glass - Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 85879, fLastValue)
+			AddPricingHistory("LowE-Plus Glass - Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 85879, fLastValue)
 			fPrice = 0.0F
 			fPrice = fPrice + 662
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("LowE-Plus Glass - Non-Stock", fPrice)
-			AddPricingHistory("LowE-Plus Glass - Non-Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 85910, fLastValue)
+			AddPricingHistory("LowE-Plus Glass - Non-Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 85910, fLastValue)
 		End If
 	End Sub
 
@@ -216,24 +216,24 @@ Partial Public Class GeneratedScript_Pricing
 			fPrice = fPrice + 600
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("LowE-Plus Glass - Stock", fPrice)
-			AddPricingHistory("LowE-Plus Glass - Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 85881, fLastValue)
+			AddPricingHistory("LowE-Plus Glass - Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 85881, fLastValue)
 			fPrice = 0.0F
 			fPrice = fPrice + 600
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("LowE-Plus Glass - Non-Stock", fPrice)
-			AddPricingHistory("LowE-Plus Glass - Non-Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 85911, fLastValue)
+			AddPricingHistory("LowE-Plus Glass - Non-Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 85911, fLastValue)
 		End If
 		If winProps.DV24_FrameHeightValue > 81.1875F AndAlso IsVisible(winProps.D24_FrameHeightFree) Then
 			fPrice = 0.0F
 			fPrice = fPrice + 784
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("LowE-Plus Glass - Stock", fPrice)
-			AddPricingHistory("LowE-Plus Glass - Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 85882, fLastValue)
+			AddPricingHistory("LowE-Plus Glass - Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 85882, fLastValue)
 			fPrice = 0.0F
 			fPrice = fPrice + 784
 			fLastValue = fPrice
 			winPMC.SetPriceModValue("LowE-Plus Glass - Non-Stock", fPrice)
-			AddPricingHistory("LowE-Plus Glass - Non-Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.None, -1.0F, "=", 85912, fLastValue)
+			AddPricingHistory("LowE-Plus Glass - Non-Stock", fPrice, CSng(iUnit), -1.0F, SubUnitTypes.NotSpecified, -1.0F, "=", 85912, fLastValue)
 		End If
 	End Sub
 

@@ -25,7 +25,7 @@ Private Sub GeneratePriceMods_PB7_R88397(ByVal wsProps As GeneratedScript_Pricin
         winPMC.SetPriceModValue("LowE-Plus Glass - Stock", tempPM)
         ' The "=" entry records that the stock value was set outright, overwriting any earlier
         ' amount.
-        AddPricingHistory("LowE-Plus Glass - Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 88396, tempPM2, False)
+        AddPricingHistory("LowE-Plus Glass - Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.NotSpecified, -1.0, "=", 88396, tempPM2, False)
         End If
     End If
     If (winProps.iPType = ProductTypes.SliderChop ) Then
@@ -37,7 +37,7 @@ Private Sub GeneratePriceMods_PB7_R88397(ByVal wsProps As GeneratedScript_Pricin
         tempPM = DataAccess.LookupPricingDim("Slider Wide Sash Glass Triple Loweplus Quad", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("LowE-Plus Glass - Stock", tempPM)
-        AddPricingHistory("LowE-Plus Glass - Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 88403, tempPM2, False)
+        AddPricingHistory("LowE-Plus Glass - Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.NotSpecified, -1.0, "=", 88403, tempPM2, False)
         End If
     End If
     ' SliderSC uses the OXO table only when the visible answer is one of the two centre-panel
@@ -51,7 +51,7 @@ Private Sub GeneratePriceMods_PB7_R88397(ByVal wsProps As GeneratedScript_Pricin
         tempPM = DataAccess.LookupPricingDim("Slider Wide Sash Glass Triple LowEplus OXO", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("LowE-Plus Glass - Stock", tempPM)
-        AddPricingHistory("LowE-Plus Glass - Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 88404, tempPM2, False)
+        AddPricingHistory("LowE-Plus Glass - Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.NotSpecified, -1.0, "=", 88404, tempPM2, False)
         End If
     End If
     ' This is the remaining SliderSC case: the question is visible and the answer is neither
@@ -66,7 +66,7 @@ Private Sub GeneratePriceMods_PB7_R88397(ByVal wsProps As GeneratedScript_Pricin
         tempPM = DataAccess.LookupPricingDim("Slider Wide Sash Glass Tiple LowePLus XOOnOOX", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("LowE-Plus Glass - Stock", tempPM)
-        AddPricingHistory("LowE-Plus Glass - Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 88405, tempPM2, False)
+        AddPricingHistory("LowE-Plus Glass - Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.NotSpecified, -1.0, "=", 88405, tempPM2, False)
         End If
     End If
     ' Non-Stock is overwritten with zero for every product on each run, so any earlier value for
@@ -78,7 +78,7 @@ Private Sub GeneratePriceMods_PB7_R88397(ByVal wsProps As GeneratedScript_Pricin
         tempPM = 0.0
         tempPM2 = tempPM
         winPMC.SetPriceModValue("LowE-Plus Glass - Non-Stock", tempPM)
-        AddPricingHistory("LowE-Plus Glass - Non-Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 88402, tempPM2, False)
+        AddPricingHistory("LowE-Plus Glass - Non-Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.NotSpecified, -1.0, "=", 88402, tempPM2, False)
         End If
     End If
     ' The height limits differ by series. Series 21 to 24 get the markup above 81.5, and every
@@ -99,7 +99,7 @@ Private Sub GeneratePriceMods_PB7_R88397(ByVal wsProps As GeneratedScript_Pricin
         ' rounded. Example: 41.37 × 1.2 = 49.644, rounded up to one decimal gives 49.7.
         tempPM = Round(tempPM, 1, RoundingDirections.Up)
         winPMC.SetPriceModValue("LowE-Plus Glass - Stock", tempPM)
-        AddPricingHistory("LowE-Plus Glass - Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "x", 88406, tempPM2, False)
+        AddPricingHistory("LowE-Plus Glass - Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.NotSpecified, -1.0, "x", 88406, tempPM2, False)
         End If
     End If
     If (True) Then
@@ -114,7 +114,7 @@ Private Sub GeneratePriceMods_PB7_R88397(ByVal wsProps As GeneratedScript_Pricin
         ' frame 60.0, then 60.0 / 2.45 ≈ 24.49. Without the tall markup, 50.0 / 2.45 ≈ 20.41.
         tempPM = winPMC.GetPriceModValue("LowE-Plus Glass - Stock") / tempPM
         winPMC.SetPriceModValue("LowE-Plus Glass - Stock", tempPM)
-        AddPricingHistory("LowE-Plus Glass - Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "/", 88407, tempPM2, False)
+        AddPricingHistory("LowE-Plus Glass - Stock", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.NotSpecified, -1.0, "/", 88407, tempPM2, False)
         End If
     End If
 End Sub
@@ -150,7 +150,7 @@ Private Sub GeneratePriceMods_PB7_R63123(ByVal wsProps As GeneratedScript_Pricin
         tempPM = 0.0
         tempPM2 = tempPM
         winPMC.SetPriceModValue("Low E Argon Glass", tempPM)
-        AddPricingHistory("Low E Argon Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 63774, tempPM2, False)
+        AddPricingHistory("Low E Argon Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.NotSpecified, -1.0, "=", 63774, tempPM2, False)
         End If
     End If
     If (winProps.QV4_Glass_GlazingMethodAnswer = "Triple - Sealed Unit") AndAlso (IsVisible(winProps.Q4_Glass_GlazingMethod)) AndAlso (winProps.QV36_Glass_GlassTypeAnswer = "Low-E/Argon") AndAlso (IsVisible(winProps.Q36_Glass_GlassType)) Then
@@ -165,7 +165,7 @@ Private Sub GeneratePriceMods_PB7_R63123(ByVal wsProps As GeneratedScript_Pricin
         ' rather than replacing it. Running this twice would double-count.
         tempPM = tempPM + winPMC.GetPriceModValue("Triple Thermo")
         winPMC.SetPriceModValue("Triple Thermo", tempPM)
-        AddPricingHistory("Triple Thermo", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "+", 63775, tempPM2, False)
+        AddPricingHistory("Triple Thermo", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.NotSpecified, -1.0, "+", 63775, tempPM2, False)
         End If
     End If
     If (winProps.QV4_Glass_GlazingMethodAnswer = "Laminated - Sealed Unit") AndAlso (IsVisible(winProps.Q4_Glass_GlazingMethod)) AndAlso (winProps.QV36_Glass_GlassTypeAnswer = "Low-E/Argon") AndAlso (IsVisible(winProps.Q36_Glass_GlassType)) Then
@@ -179,7 +179,7 @@ Private Sub GeneratePriceMods_PB7_R63123(ByVal wsProps As GeneratedScript_Pricin
         ' Adds onto the existing Laminated Glass amount, as with Triple Thermo.
         tempPM = tempPM + winPMC.GetPriceModValue("Laminated Glass")
         winPMC.SetPriceModValue("Laminated Glass", tempPM)
-        AddPricingHistory("Laminated Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "+", 63776, tempPM2, False)
+        AddPricingHistory("Laminated Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.NotSpecified, -1.0, "+", 63776, tempPM2, False)
         End If
     End If
     ' Blinds are priced only for series 19, even though this routine also runs for series 2 and 6.
@@ -192,7 +192,7 @@ Private Sub GeneratePriceMods_PB7_R63123(ByVal wsProps As GeneratedScript_Pricin
         tempPM = DataAccess.LookupPricingDim("Panel SL Wide Sash Glass Blinds", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("Internal Blinds", tempPM)
-        AddPricingHistory("Internal Blinds", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 63777, tempPM2, False)
+        AddPricingHistory("Internal Blinds", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.NotSpecified, -1.0, "=", 63777, tempPM2, False)
         End If
     End If
     ' Only the answer text is tested here, not the question's visibility, unlike the triple,
@@ -206,7 +206,7 @@ Private Sub GeneratePriceMods_PB7_R63123(ByVal wsProps As GeneratedScript_Pricin
         tempPM = DataAccess.LookupPricingDim("Panel SL Wide Sash Glass Bronze or Grey", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("Bronze Glass", tempPM)
-        AddPricingHistory("Bronze Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 63778, tempPM2, False)
+        AddPricingHistory("Bronze Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.NotSpecified, -1.0, "=", 63778, tempPM2, False)
         End If
     End If
     ' Same table as bronze, but the result goes to a separate Grey Glass mod.
@@ -219,7 +219,7 @@ Private Sub GeneratePriceMods_PB7_R63123(ByVal wsProps As GeneratedScript_Pricin
         tempPM = DataAccess.LookupPricingDim("Panel SL Wide Sash Glass Bronze or Grey", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("Grey Glass", tempPM)
-        AddPricingHistory("Grey Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 63779, tempPM2, False)
+        AddPricingHistory("Grey Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.NotSpecified, -1.0, "=", 63779, tempPM2, False)
         End If
     End If
 End Sub
@@ -239,7 +239,7 @@ Private Sub GeneratePriceMods_PB7_R63124(ByVal wsProps As GeneratedScript_Pricin
         tempPM = DataAccess.LookupPricingDim("Slider Ren S2 Glass Option Low E", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("Low E Argon Glass", tempPM)
-        AddPricingHistory("Low E Argon Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 63780, tempPM2, False)
+        AddPricingHistory("Low E Argon Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.NotSpecified, -1.0, "=", 63780, tempPM2, False)
         End If
     End If
     If (winProps.QV36_Glass_GlassTypeAnswer = "Bronze, Low-E/Argon") Then
@@ -253,7 +253,7 @@ Private Sub GeneratePriceMods_PB7_R63124(ByVal wsProps As GeneratedScript_Pricin
         tempPM = DataAccess.LookupPricingDim("Slider Ren S2 Glass Bronze Grey dbl", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("Bronze Glass", tempPM)
-        AddPricingHistory("Bronze Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 63781, tempPM2, False)
+        AddPricingHistory("Bronze Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.NotSpecified, -1.0, "=", 63781, tempPM2, False)
         End If
     End If
     If (winProps.QV36_Glass_GlassTypeAnswer = "Grey, Low-E/Argon") Then
@@ -265,7 +265,7 @@ Private Sub GeneratePriceMods_PB7_R63124(ByVal wsProps As GeneratedScript_Pricin
         tempPM = DataAccess.LookupPricingDim("Slider Ren S2 Glass Bronze Grey dbl", "0", tempPM, 0.0F, lpr_, m_iPriceBookID)
         tempPM2 = tempPM
         winPMC.SetPriceModValue("Grey Glass", tempPM)
-        AddPricingHistory("Grey Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.None, -1.0, "=", 63782, tempPM2, False)
+        AddPricingHistory("Grey Glass", tempPM , CType(iUnit, Single), -1.0, SubUnitTypes.NotSpecified, -1.0, "=", 63782, tempPM2, False)
         End If
     End If
 End Sub

@@ -10,7 +10,7 @@ Partial Public Class GeneratedScript_Pricing
 
     Protected Const UNDEFINED_VALUE As Single = -1
     Protected Const pksNA As SubUnitTypes = CType(-1, SubUnitTypes)
-    Protected Const SubUnitTypeNone As SubUnitTypes = SubUnitTypes.None
+    Protected Const SubUnitTypeNone As SubUnitTypes = SubUnitTypes.NotSpecified
     Protected Const do_not_care As PricingReturnCodes = CType(0, PricingReturnCodes)
 
     ' The kinds of price mods (the script generator's PriceModTypes), of which 228's rules declare locals.

@@ -39,7 +39,7 @@ Partial Public Class GeneratedScript_Pricing
             ' The second key is the fixed string "0", so only the width varies within a table. The
             ' table name selects the jamb band and the height group. A misspelt name is not caught
             ' here.
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 4-5", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 4-5", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             ' Base Price is assigned directly rather than adjusted. This matches the "=" operator
             ' recorded in the history entry that follows.
             winPMC.SetPriceModValue("Base Price", decBasePrice)
@@ -57,7 +57,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb63758825 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 6-7", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 6-7", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 78999, decBasePrice, False)
         End If
@@ -70,7 +70,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb9975 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 9", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 9", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79000, decBasePrice, False)
         End If
@@ -81,7 +81,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb9825115 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 10-11", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 10-11", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79001, decBasePrice, False)
         End If
@@ -93,7 +93,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb11625135 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 12-13", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 12-13", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79002, decBasePrice, False)
         End If
@@ -115,7 +115,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb055 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 4-5 H12", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 4-5 H12", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79003, decBasePrice, False)
         End If
@@ -126,7 +126,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb63758825 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 6-7 H12", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 6-7 H12", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79004, decBasePrice, False)
         End If
@@ -137,7 +137,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb9975 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 9 H12", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 9 H12", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79005, decBasePrice, False)
         End If
@@ -148,7 +148,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb9825115 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 10-11 H12", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 10-11 H12", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79006, decBasePrice, False)
         End If
@@ -159,7 +159,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb11625135 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 12-13 H12", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 12-13 H12", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79007, decBasePrice, False)
         End If
@@ -179,7 +179,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb055 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 4-5 H20", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 4-5 H20", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79008, decBasePrice, False)
         End If
@@ -190,7 +190,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb63758825 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 6-7 H20", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 6-7 H20", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79009, decBasePrice, False)
         End If
@@ -201,7 +201,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb9975 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 9 H20", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 9 H20", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79010, decBasePrice, False)
         End If
@@ -212,7 +212,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb9825115 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 10-11 H20", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 10-11 H20", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79011, decBasePrice, False)
         End If
@@ -223,7 +223,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb11625135 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 12-13 H20", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 12-13 H20", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79012, decBasePrice, False)
         End If
@@ -243,7 +243,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb055 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 4-5 H28", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 4-5 H28", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79013, decBasePrice, False)
         End If
@@ -254,7 +254,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb63758825 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 6-7 H28", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 6-7 H28", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79014, decBasePrice, False)
         End If
@@ -265,7 +265,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb9975 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 9 H28", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 9 H28", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79015, decBasePrice, False)
         End If
@@ -276,7 +276,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb9825115 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 10-11 H28", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 10-11 H28", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79016, decBasePrice, False)
         End If
@@ -287,7 +287,7 @@ Partial Public Class GeneratedScript_Pricing
         If winProps.CF_isTopliteJamb11625135 Then
             Dim dLookupVar As Single
             dLookupVar = CalculateOtherPricingVariable(winPMC.ContainingUnit, Nothing, DimensionSets.Frame, RoundingDirections.ToIncrement, 0.01, RoundingDirections.ToIncrement, 0.01, "Frame Width")
-            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 12-13 H28", "0", dLookupVar, 0, PricingReturnCodes.NoAdjustment, m_iPriceBookID)
+            Dim decBasePrice As Single = Me.DataAccess.LookupPricingDim("Transom Rect Base Price PVC 12-13 H28", "0", dLookupVar, 0, PricingReturnCodes.NoRound, m_iPriceBookID)
             winPMC.SetPriceModValue("Base Price", decBasePrice)
             AddPricingHistory("Base Price", decBasePrice, iUnit, -1, -1, -1, "=", 79017, decBasePrice, False)
         End If

@@ -24,7 +24,7 @@ Partial Public Class GeneratedScript_Pricing
             fVal += 61
             fValDim1 = fVal
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 77900, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 77900, fValDim1, False)
         End If
 
         ' Six glazing methods share one sub-rule. Only "Thermo Exterior & Interior" goes to
@@ -55,7 +55,7 @@ Partial Public Class GeneratedScript_Pricing
             fVal = DataAccess.LookupPricingDim("Slider 2plus2 Color Option Brown and White", "0", fVal, 0, iDimCode, m_iPriceBookID)
             fValDim1 = fVal
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 77944, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 77944, fValDim1, False)
         End If
 
         If (winProps.QV38_BaseColor_ExteriorAluminumBaseColorAnswer = "Commercial Brown (A19)" AndAlso IsVisible(winProps.Q38_BaseColor_ExteriorAluminumBaseColor)) AndAlso (winProps.QV39_BaseColor_InteriorAluminumBaseColorAnswer = "Commercial Brown (A19)" AndAlso IsVisible(winProps.Q39_BaseColor_InteriorAluminumBaseColor)) OrElse _
@@ -66,7 +66,7 @@ Partial Public Class GeneratedScript_Pricing
             fVal = DataAccess.LookupPricingDim("Slider 2plus2 Color Option Commercial Brown", "0", fVal, 0, iDimCode, m_iPriceBookID)
             fValDim1 = fVal
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 77945, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 77945, fValDim1, False)
         End If
 
         ' Product types 24 and 25 share one sub-rule set. Type 26 has its own, and any other
@@ -88,7 +88,7 @@ Partial Public Class GeneratedScript_Pricing
             fVal = DataAccess.LookupPricingDim("Slider 2plus2 Glass Option Vgroove", "0", fVal, 0, iDimCode, m_iPriceBookID)
             fValDim1 = fVal
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 79036, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79036, fValDim1, False)
         End If
 
         If winProps.iPType = 26 AndAlso winProps.QV7_Glass_ExteriorPanelGlassTypeAnswer = "V-Groove, Low-E/Argon" AndAlso IsVisible(winProps.Q7_Glass_ExteriorPanelGlassType) Then
@@ -100,7 +100,7 @@ Partial Public Class GeneratedScript_Pricing
             fVal = DataAccess.LookupPricingDim("Slider 2plus2 Glass Option Vgroove Quad", "0", fVal, 0, iDimCode, m_iPriceBookID)
             fValDim1 = fVal
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 79037, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 79037, fValDim1, False)
         End If
 
         If winProps.iPType <> 26 AndAlso winProps.QV8_Glass_InteriorPanelGlassTypeAnswer = "V-Groove, Low-E/Argon" AndAlso IsVisible(winProps.Q8_Glass_InteriorPanelGlassType) Then
@@ -114,7 +114,7 @@ Partial Public Class GeneratedScript_Pricing
             ' becomes 240. The history gets the sum as fVal and the single lookup as fValDim1.
             fVal += winPMC.GetPriceModValue(sPriceMod)
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "+", 79038, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "+", 79038, fValDim1, False)
         End If
 
         If winProps.iPType = 26 AndAlso winProps.QV8_Glass_InteriorPanelGlassTypeAnswer = "V-Groove, Low-E/Argon" AndAlso IsVisible(winProps.Q8_Glass_InteriorPanelGlassType) Then
@@ -127,7 +127,7 @@ Partial Public Class GeneratedScript_Pricing
             ' Quad table.
             fVal += winPMC.GetPriceModValue(sPriceMod)
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "+", 79039, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "+", 79039, fValDim1, False)
         End If
 
         ' Same split by product type as above, applied after the V-Groove steps.
@@ -160,7 +160,7 @@ Partial Public Class GeneratedScript_Pricing
             fVal = DataAccess.LookupPricingDim("Slider 2Plus2 Clear Anodized Sill Extension", "0", fVal, 0, iDimCode, m_iPriceBookID)
             fValDim1 = fVal
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78053, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78053, fValDim1, False)
         End If
 
         ' All three PVC brickmould variants with the 1 1/4" sill share one table. Only one
@@ -174,7 +174,7 @@ Partial Public Class GeneratedScript_Pricing
             fVal = DataAccess.LookupPricingDim("Slider 2Plus2 Brickmould REG, NF or J", "0", fVal, 0, iDimCode, m_iPriceBookID)
             fValDim1 = fVal
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78054, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78054, fValDim1, False)
         End If
 
         If winProps.QV27_Frame_BrickmouldorNailFinAnswer = "PVC Capped Wood Brickmould, Ext Sill 1 1/4""" AndAlso IsVisible(winProps.Q27_Frame_BrickmouldorNailFin) OrElse _
@@ -185,7 +185,7 @@ Partial Public Class GeneratedScript_Pricing
             fVal = DataAccess.LookupPricingDim("Slider 2Plus2 Brickmould WOOD CAPPED", "0", fVal, 0, iDimCode, m_iPriceBookID)
             fValDim1 = fVal
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78055, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78055, fValDim1, False)
         End If
 
         If winProps.QV27_Frame_BrickmouldorNailFinAnswer = "PVC Capped Wood Brickmould, Ext Sill 2""" AndAlso IsVisible(winProps.Q27_Frame_BrickmouldorNailFin) Then
@@ -195,7 +195,7 @@ Partial Public Class GeneratedScript_Pricing
             fVal = DataAccess.LookupPricingDim("Slider 2Plus2 Brickmould WOOD CAPPED 2inch", "0", fVal, 0, iDimCode, m_iPriceBookID)
             fValDim1 = fVal
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78056, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78056, fValDim1, False)
         End If
 
         ' Only Aluminum Capped Outside frames get exterior capping. Other exterior colours add
@@ -207,7 +207,7 @@ Partial Public Class GeneratedScript_Pricing
             fVal = DataAccess.LookupPricingDim("Slider 2plus2 Ext Aluminium Brown", "0", fVal, 0, iDimCode, m_iPriceBookID)
             fValDim1 = fVal
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78057, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78057, fValDim1, False)
         End If
 
         ' This is the White counterpart of the Brown capping step. A single exterior colour
@@ -219,7 +219,7 @@ Partial Public Class GeneratedScript_Pricing
             fVal = DataAccess.LookupPricingDim("Slider 2plus2 Ext Aluminium White", "0", fVal, 0, iDimCode, m_iPriceBookID)
             fValDim1 = fVal
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78058, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78058, fValDim1, False)
         End If
 
         ' 8 1/2" and 9 1/2" share one sub-rule, and 10" and 10 1/4" share the next.
@@ -252,7 +252,7 @@ Partial Public Class GeneratedScript_Pricing
             fVal = DataAccess.LookupPricingDim("Slider 2Plus2 Int J 3 Sides", "0", fVal, 0, iDimCode, m_iPriceBookID)
             fValDim1 = fVal
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78059, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78059, fValDim1, False)
         End If
 
         If winProps.QV17_Frame_InteriorPVCJTrim34Answer = "4 Sides" AndAlso IsVisible(winProps.Q17_Frame_InteriorPVCJTrim34) Then
@@ -262,7 +262,7 @@ Partial Public Class GeneratedScript_Pricing
             fVal = DataAccess.LookupPricingDim("Slider 2Plus2 Int J 4 Sides", "0", fVal, 0, iDimCode, m_iPriceBookID)
             fValDim1 = fVal
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 78060, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 78060, fValDim1, False)
         End If
 
         ' Scales whatever the Brickmould mod holds after the lookups above, so it must stay
@@ -279,7 +279,7 @@ Partial Public Class GeneratedScript_Pricing
             ' price.
             fVal = fVal * winPMC.GetPriceModValue(sPriceMod)
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "x", 77949, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 77949, fValDim1, False)
         End If
 
         If winProps.QV18_Frame_InteriorFrameMaterialAnswer = "PVC Capped Inside" AndAlso IsVisible(winProps.Q18_Frame_InteriorFrameMaterial) AndAlso winProps.QV39_BaseColor_InteriorAluminumBaseColorAnswer = "Commercial Brown (A19)" AndAlso IsVisible(winProps.Q39_BaseColor_InteriorAluminumBaseColor) Then
@@ -292,7 +292,7 @@ Partial Public Class GeneratedScript_Pricing
             ' step that sets "Interior Frame Extension" would change the result.
             fVal = fVal * winPMC.GetPriceModValue(sPriceMod)
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "x", 77950, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "x", 77950, fValDim1, False)
         End If
 
         If winProps.QV15_Hardware_KeyedOptionAnswer = "With Keylock" AndAlso IsVisible(winProps.Q15_Hardware_KeyedOption) Then
@@ -303,7 +303,7 @@ Partial Public Class GeneratedScript_Pricing
             fVal += 294
             fValDim1 = fVal
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 77951, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 77951, fValDim1, False)
         End If
 
         If winProps.QV33_Hardware_KeyedAlikeAnswer = "Keyed Alike" AndAlso IsVisible(winProps.Q33_Hardware_KeyedAlike) Then
@@ -315,7 +315,7 @@ Partial Public Class GeneratedScript_Pricing
             fVal += 98
             fValDim1 = fVal
             winPMC.SetPriceModValue(sPriceMod, fVal)
-            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSet, -1, "=", 77952, fValDim1, False)
+            AddPricingHistory(sPriceMod, fVal, iUnit, -1, SubUnitTypes.NotSpecified, -1, "=", 77952, fValDim1, False)
         End If
     End Sub
 

@@ -28,7 +28,7 @@ Partial Public Class GeneratedScript_Pricing
             fFinalPrice = fBasePrice
             'Set the price mod value for the current window.
             winPMC.SetPriceModValue("Paint - Handle", fBasePrice)
-            AddPricingHistory("Paint - Handle", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 89274, fFinalPrice, False)
+            AddPricingHistory("Paint - Handle", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 89274, fFinalPrice, False)
         End If
         ' Together with the block above, this covers every answer to a visible lock-color
         ' question, so a visible "Yes" always sets 61. If the lock-color question is hidden,
@@ -39,7 +39,7 @@ Partial Public Class GeneratedScript_Pricing
             fFinalPrice = fBasePrice
             'Set the price mod value for the current window.
             winPMC.SetPriceModValue("Paint - Handle", fBasePrice)
-            AddPricingHistory("Paint - Handle", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 82345, fFinalPrice, False)
+            AddPricingHistory("Paint - Handle", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 82345, fFinalPrice, False)
         End If
         ' Must stay after both blocks above: R82981 subtracts from the current "Paint - Handle"
         ' value, so it needs the 61 they set. Calling it earlier would subtract from whatever
@@ -57,7 +57,7 @@ Partial Public Class GeneratedScript_Pricing
             fFinalPrice = fBasePrice
             'Set the price mod value for the current window.
             winPMC.SetPriceModValue("Paint - 2 Different Colors", fBasePrice)
-            AddPricingHistory("Paint - 2 Different Colors", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 63878, fFinalPrice, False)
+            AddPricingHistory("Paint - 2 Different Colors", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 63878, fFinalPrice, False)
         End If
         ' AndAlso binds tighter than OrElse, so this reads as (model is none of the four listed)
         ' OrElse series 1, 19, 18 or 24. A listed series qualifies even with a garden model
@@ -70,7 +70,7 @@ Partial Public Class GeneratedScript_Pricing
             fFinalPrice = fBasePrice
             'Set the price mod value for the current window.
             winPMC.SetPriceModValue("Paint - 2 Different Colors", fBasePrice)
-            AddPricingHistory("Paint - 2 Different Colors", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 63886, fFinalPrice, False)
+            AddPricingHistory("Paint - 2 Different Colors", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 63886, fFinalPrice, False)
         End If
         ' A unit in series 1, 19, 18 or 24 with a visible Embossed or Flat model also matches the
         ' block above. Both blocks then set "Paint - 2 Different Colors", this one last, and both
@@ -83,7 +83,7 @@ Partial Public Class GeneratedScript_Pricing
             fFinalPrice = fBasePrice
             'Set the price mod value for the current window.
             winPMC.SetPriceModValue("Paint - 2 Different Colors", fBasePrice)
-            AddPricingHistory("Paint - 2 Different Colors", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 72828, fFinalPrice, False)
+            AddPricingHistory("Paint - 2 Different Colors", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 72828, fFinalPrice, False)
         End If
     End Sub
     ''' <summary>
@@ -111,7 +111,7 @@ Partial Public Class GeneratedScript_Pricing
             ' Both credit blocks in this method can match the same unit, for example a "D"
             ' backplate with matching interior and exterior colors. Each match subtracts a further
             ' 61 from the current value.
-            AddPricingHistory("Paint - Handle", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "-", 82980, fFinalPrice, False)
+            AddPricingHistory("Paint - Handle", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "-", 82980, fFinalPrice, False)
         End If
         ' Same shape as the credit above but keyed on exterior color. The "D" backplate needs the
         ' brown exterior, and the Level 40 handle needs the black one.
@@ -122,7 +122,7 @@ Partial Public Class GeneratedScript_Pricing
             fBasePrice = winPMC.GetPriceModValue("Paint - Handle") - fBasePrice
             'Set the price mod value for the current window.
             winPMC.SetPriceModValue("Paint - Handle", fBasePrice)
-            AddPricingHistory("Paint - Handle", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "-", 82972, fFinalPrice, False)
+            AddPricingHistory("Paint - Handle", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "-", 82972, fFinalPrice, False)
         End If
     End Sub
     ''' <summary>
@@ -150,7 +150,7 @@ Partial Public Class GeneratedScript_Pricing
             fFinalPrice = fBasePrice
             'Set the price mod value for the current window.
             winPMC.SetPriceModValue("Woodgrain Staining - 1 Side", fBasePrice)
-            AddPricingHistory("Woodgrain Staining - 1 Side", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 72820, fFinalPrice, False)
+            AddPricingHistory("Woodgrain Staining - 1 Side", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 72820, fFinalPrice, False)
         End If
         ' Garden models Embossed and Flat use the garden slider feature. Cambered Top and Round
         ' Top use the STYL feature above.
@@ -163,7 +163,7 @@ Partial Public Class GeneratedScript_Pricing
             fFinalPrice = fBasePrice
             'Set the price mod value for the current window.
             winPMC.SetPriceModValue("Woodgrain Staining - 1 Side", fBasePrice)
-            AddPricingHistory("Woodgrain Staining - 1 Side", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 72821, fFinalPrice, False)
+            AddPricingHistory("Woodgrain Staining - 1 Side", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 72821, fFinalPrice, False)
         End If
         ' Same grouping as in R64851, written in the other order, but series 24 is not included
         ' here.
@@ -176,7 +176,7 @@ Partial Public Class GeneratedScript_Pricing
             fFinalPrice = fBasePrice
             'Set the price mod value for the current window.
             winPMC.SetPriceModValue("Woodgrain Staining - 1 Side", fBasePrice)
-            AddPricingHistory("Woodgrain Staining - 1 Side", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 72822, fFinalPrice, False)
+            AddPricingHistory("Woodgrain Staining - 1 Side", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 72822, fFinalPrice, False)
         End If
     End Sub
     ''' <summary>
@@ -200,7 +200,7 @@ Partial Public Class GeneratedScript_Pricing
             fFinalPrice = fBasePrice
             'Set the price mod value for the current window.
             winPMC.SetPriceModValue("Woodgrain Staining - 2 Sides", fBasePrice)
-            AddPricingHistory("Woodgrain Staining - 2 Sides", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 72823, fFinalPrice, False)
+            AddPricingHistory("Woodgrain Staining - 2 Sides", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 72823, fFinalPrice, False)
         End If
         ' AndAlso binds tighter than OrElse: (model is none of the four) OrElse series 1, 19 or
         ' 18. The model tests do not check IsVisible.
@@ -213,7 +213,7 @@ Partial Public Class GeneratedScript_Pricing
             fFinalPrice = fBasePrice
             'Set the price mod value for the current window.
             winPMC.SetPriceModValue("Woodgrain Staining - 2 Sides", fBasePrice)
-            AddPricingHistory("Woodgrain Staining - 2 Sides", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 72824, fFinalPrice, False)
+            AddPricingHistory("Woodgrain Staining - 2 Sides", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 72824, fFinalPrice, False)
         End If
         If (((winProps.QV38_Garden_DoorModelAnswer = "Embossed") AndAlso IsVisible(winProps.Q38_Garden_DoorModel)) OrElse ((winProps.QV38_Garden_DoorModelAnswer = "Flat") AndAlso IsVisible(winProps.Q38_Garden_DoorModel))) Then
             sPType = winProps.iPType
@@ -224,7 +224,7 @@ Partial Public Class GeneratedScript_Pricing
             fFinalPrice = fBasePrice
             'Set the price mod value for the current window.
             winPMC.SetPriceModValue("Woodgrain Staining - 2 Sides", fBasePrice)
-            AddPricingHistory("Woodgrain Staining - 2 Sides", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 72825, fFinalPrice, False)
+            AddPricingHistory("Woodgrain Staining - 2 Sides", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 72825, fFinalPrice, False)
         End If
     End Sub
     ''' <summary>
@@ -248,7 +248,7 @@ Partial Public Class GeneratedScript_Pricing
             fFinalPrice = fBasePrice
             'Set the price mod value for the current window.
             winPMC.SetPriceModValue("Woodgrain Staining - 2 Different Colors", fBasePrice)
-            AddPricingHistory("Woodgrain Staining - 2 Different Colors", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 63887, fFinalPrice, False)
+            AddPricingHistory("Woodgrain Staining - 2 Different Colors", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 63887, fFinalPrice, False)
             sPType = winProps.iPType
             sPColor = winProps.QV48_ColorFinish_PaintAnswer
             sPFeature = "Slider Paint Garden - 2 Sides"
@@ -257,7 +257,7 @@ Partial Public Class GeneratedScript_Pricing
             fFinalPrice = fBasePrice
             'Set the price mod value for the current window.
             winPMC.SetPriceModValue("Woodgrain Staining - 2 Different Colors", fBasePrice)
-            AddPricingHistory("Woodgrain Staining - 2 Different Colors", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 72826, fFinalPrice, False)
+            AddPricingHistory("Woodgrain Staining - 2 Different Colors", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 72826, fFinalPrice, False)
         End If
         ' Series 1, 19 or 18 qualifies even with a garden model chosen, so such a unit can also
         ' match the garden block above. In that case this block sets the value last.
@@ -270,7 +270,7 @@ Partial Public Class GeneratedScript_Pricing
             fFinalPrice = fBasePrice
             'Set the price mod value for the current window.
             winPMC.SetPriceModValue("Woodgrain Staining - 2 Different Colors", fBasePrice)
-            AddPricingHistory("Woodgrain Staining - 2 Different Colors", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 72827, fFinalPrice, False)
+            AddPricingHistory("Woodgrain Staining - 2 Different Colors", fBasePrice, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 72827, fFinalPrice, False)
         End If
     End Sub
 

@@ -48,7 +48,7 @@ Partial Public Class GeneratedScript_Pricing
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
             ' The history entry records rule 61040 for this cell. Keep each rule number with
             ' its price when editing the table, or the history will point at the wrong rule.
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61040, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61040, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue = 70.375 AndAlso winProps.DV8_FrameHeightValue = 79.1875) Then
             '  Base Price
@@ -56,7 +56,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1920
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61042, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61042, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue = 59.375 AndAlso winProps.DV8_FrameHeightValue = 81.1875) Then
             '  Base Price
@@ -64,7 +64,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1737
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61249, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61249, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue = 70.375 AndAlso winProps.DV8_FrameHeightValue = 81.1875) Then
             '  Base Price
@@ -72,7 +72,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1936
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61250, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61250, bTemporary, False)
         End If
     End Sub
     ''' <summary>
@@ -90,7 +90,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1745
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61246, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61246, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue = 70.375 AndAlso winProps.DV8_FrameHeightValue = 79.1875) Then
             '  Base Price
@@ -98,7 +98,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1944
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61248, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61248, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue = 59.375 AndAlso winProps.DV8_FrameHeightValue = 81.1875) Then
             '  Base Price
@@ -106,7 +106,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1761
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61125, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61125, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue = 70.375 AndAlso winProps.DV8_FrameHeightValue = 81.1875) Then
             '  Base Price
@@ -114,7 +114,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1960
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61126, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61126, bTemporary, False)
         End If
     End Sub
     ''' <summary>
@@ -158,7 +158,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1172
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61209, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61209, bTemporary, False)
         End If
         ' A band edge belongs to the lower band. A width of 70.375 prices at 1261, while
         ' 70.4375 falls in the next band at 1675.
@@ -168,7 +168,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1261
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61027, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61027, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 70.375 AndAlso winProps.DV9_FrameWidthValue <= 83.375) Then
             '  Base Price
@@ -176,7 +176,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1675
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61229, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61229, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 83.375 AndAlso winProps.DV9_FrameWidthValue <= 94.25) Then
             '  Base Price
@@ -184,7 +184,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1894
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61230, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61230, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 94.25 AndAlso winProps.DV9_FrameWidthValue <= 102.4375) Then
             '  Base Price
@@ -192,7 +192,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 2244
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61231, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61231, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 102.4375 AndAlso winProps.DV9_FrameWidthValue <= 121.9375) Then
             '  Base Price
@@ -200,7 +200,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 2511
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61017, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61017, bTemporary, False)
         End If
     End Sub
     ''' <summary>
@@ -219,7 +219,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1184
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61218, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61218, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 59.375 AndAlso winProps.DV9_FrameWidthValue <= 70.375) Then
             '  Base Price
@@ -227,7 +227,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1271
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61220, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61220, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 70.375 AndAlso winProps.DV9_FrameWidthValue <= 83.375) Then
             '  Base Price
@@ -235,7 +235,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1675
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61221, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61221, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 83.375 AndAlso winProps.DV9_FrameWidthValue <= 94.25) Then
             '  Base Price
@@ -243,7 +243,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1894
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61030, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61030, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 94.25 AndAlso winProps.DV9_FrameWidthValue <= 102.4375) Then
             '  Base Price
@@ -251,7 +251,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 2244
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61016, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61016, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 102.4375 AndAlso winProps.DV9_FrameWidthValue <= 121.9375) Then
             '  Base Price
@@ -259,7 +259,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 2511
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61224, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61224, bTemporary, False)
         End If
     End Sub
     ''' <summary>
@@ -285,7 +285,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1197
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61225, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61225, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 59.375 AndAlso winProps.DV9_FrameWidthValue <= 70.375) Then
             '  Base Price
@@ -293,7 +293,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1284
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61235, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61235, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 70.375 AndAlso winProps.DV9_FrameWidthValue <= 83.375) Then
             '  Base Price
@@ -301,7 +301,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1700
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61236, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61236, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 83.375 AndAlso winProps.DV9_FrameWidthValue <= 94.25) Then
             '  Base Price
@@ -309,7 +309,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1919
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61237, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61237, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 94.25 AndAlso winProps.DV9_FrameWidthValue <= 102.4375) Then
             '  Base Price
@@ -317,7 +317,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 2271
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61238, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61238, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 102.4375 AndAlso winProps.DV9_FrameWidthValue <= 121.9375) Then
             '  Base Price
@@ -325,7 +325,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 2538
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61239, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61239, bTemporary, False)
         End If
     End Sub
     ''' <summary>
@@ -343,7 +343,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1209
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61233, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61233, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 59.375 AndAlso winProps.DV9_FrameWidthValue <= 70.375) Then
             '  Base Price
@@ -351,7 +351,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1296
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61228, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61228, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 70.375 AndAlso winProps.DV9_FrameWidthValue <= 83.375) Then
             '  Base Price
@@ -359,7 +359,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1700
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61014, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61014, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 83.375 AndAlso winProps.DV9_FrameWidthValue <= 94.25) Then
             '  Base Price
@@ -367,7 +367,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 1919
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61222, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61222, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 94.25 AndAlso winProps.DV9_FrameWidthValue <= 102.4375) Then
             '  Base Price
@@ -375,7 +375,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 2271
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61223, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61223, bTemporary, False)
         End If
         If (winProps.DV9_FrameWidthValue > 102.4375 AndAlso winProps.DV9_FrameWidthValue <= 121.9375) Then
             '  Base Price
@@ -383,7 +383,7 @@ Partial Public Class GeneratedScript_Pricing
             bRunningTotal += 2538
             bTemporary = bRunningTotal
             winPMC.SetPriceModValue("Base Price", bRunningTotal)
-            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.None, -1, "=", 61232, bTemporary, False)
+            AddPricingHistory("Base Price", bRunningTotal, iUnit, -1, WeltaRia.SubUnitTypes.NotSpecified, -1, "=", 61232, bTemporary, False)
         End If
     End Sub
 End Class

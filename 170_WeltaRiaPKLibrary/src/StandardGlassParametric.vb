@@ -116,7 +116,7 @@ Public Class StandardGlassParametric
             Throw New System.NotImplementedException("StandardGlassParametric.UpdateGlassObject has not been implemented for glass of shape " & Shape.ToString)
         End If
 
-        gl.GlassShape = WeltaRia.WindowTypes.Rectangular
+        gl.GlassShape = WeltaRia.WindowTypes.Rectangle
         gl.oPC.ClearPrimes()
         gl.GlassSegments.Clear()
         gl.DOSegments.Clear()

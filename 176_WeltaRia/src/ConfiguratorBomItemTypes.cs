@@ -6,8 +6,6 @@ namespace WeltaRia
         /// Values are fixed explicitly, so reordering the members keeps each number.
         /// </summary>
         Assembly = 0, AssemblyInstruction = 1, Part = 2, PartInstruction = 3,
-        // Named by 009 (Form1).
-        BomItemID_Assembly = Assembly, BomItemID_AssemblyInstruction = AssemblyInstruction, BomItemID_PartInstruction = PartInstruction, BomItemId_Part = Part,
         // Named by 059's window and door configurator (appended).
         Instruction = 4,
         Subcomponent = 5

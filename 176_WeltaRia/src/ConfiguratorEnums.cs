@@ -14,40 +14,31 @@ namespace WeltaRia
         // Named by 091 (the XML EDI import) (appended).
         LocalConfigurationPackage = 9,
         // Named by 107 (NonConfiguredParts).
-        LocalData = Local, RemoteData = Remote, TestMode = 10,
-        // Named by the parts configurator (099): its catalogue in a local database file, on SQL Server, or in the extended repository.
-        LocalDBFile = Local, SQLServer = Remote, ExtendedRepository = 11,
+        TestMode = 10,
+        // Named by the parts configurator (099): its catalogue in the extended repository.
+        ExtendedRepository = 11,
         // Named by 059's window and door configurator (appended).
-        ADataAccess = Local,
-        None = 12,
-        Xml = Remote
+        None = 12
  }
 
     /// <summary>
     /// Normal is 0 and is the default when no code has been set.
     /// </summary>
-    public enum ConfiguratorReturnCode { Normal, Cancel, Error, SwitchConfigurators, SwitchConfiguratorsForEdit, Default = Normal,
+    public enum ConfiguratorReturnCode { Normal, Cancel, Error, SwitchConfigurators, SwitchConfiguratorsForEdit,
         // Named by the configurator call: the user took the current lines over, and the line's configuration was not found or is of another version.
         ChoiceUseCurrentRead = 5, ConfigurationNotFound, ConfigurationVersionWrong,
         // Members the business logic names (appended).
         CompletedNormally = 8,
         EndedAfterException = 9,
         UserCanceledSession = 10,
-        // Named by the line configurators (021, 138).
-        Success = Normal, NoError = Normal,
-        // Named by 107.
-        ok = Normal,
         // Named by the parts configurator (099): a configurable part was chosen (its unit configuration is edited next), and the line's part is gone.
         EditStockUnitConfig = 11,
         EditPackageUnitConfig = 12,
         UnknownPartMismatch = 13,
-        UserCancelled = Cancel,
         // Named by the configurator's screens (132).
         FinishAndConfigure = 14,
         FinishedConfigurator = 15,
         // Named by 059's window and door configurator (appended).
-        Canceled = Cancel,
-        SwitchConfigurator = SwitchConfigurators,
         SwitchConfiguratorType = 16,
         // A session that ended normally (the form's OK, a line saved) or that the user cancelled: the session's own codes.
         ReturnComplete = CompletedNormally,

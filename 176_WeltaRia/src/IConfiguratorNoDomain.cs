@@ -374,15 +374,12 @@ namespace WeltaRia
     /// Underlying values are fixed explicitly, so stored or passed numbers keep their meaning.
     /// </summary>
     public enum LocalDataAccessTypes { Access = 0, CodeBase = 1, SQLite = 2,
-        // Named by the line configurators (021: its default; 138: SQL CE; 107).
-        eDALDefault = Access, SqlCe = 3, Data = 4,
+        // Named by the line configurators (138: SQL CE; 107).
+        SqlCe = 3, Data = 4,
         // Named by the parts configurator (099): none set yet.
         None = 5,
-        // Named by 059's window and door configurator (appended).
-        LocalAssembly = CodeBase,
-        LocalDatabase = SQLite,
-        // Named by 073's unit test run: none chosen yet, the data compiled into the PK DLL, and the cross-reference .mdb.
-        Local_Unknown = None, PKDLL = CodeBase, CrossReferenceMDB = Access
+        // Named by 073's unit test run: none chosen yet.
+        Local_Unknown = None
  }
 
     /// <summary>

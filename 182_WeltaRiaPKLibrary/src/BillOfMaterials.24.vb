@@ -156,7 +156,7 @@ Partial Public Class BillOfMaterials
                     ' Any error while building the facing text is swallowed, keeping whatever
                     ' text was already added.
                     Select Case ow.Shape
-                        Case WindowTypes.Rectangular
+                        Case WindowTypes.Rectangle
                         Case WindowTypes.CircleArch
                         Case WindowTypes.Load
                         Case WindowTypes.Trapezoid

@@ -289,12 +289,12 @@ Public Class Diamond
                 ' loop every vertex is both the start of one segment and the end of another, so
                 ' all vertices are covered.
                 For Each oGS In oSL
-                    If oGS.SegmentType = SegmentTypes.LineSegment Then
+                    If oGS.SegmentType = SegmentTypes.Line Then
                         oLS = oGS
                         If oLS.StartX < nLeft Then nLeft = oLS.StartX
                         If oLS.StartY < nBottom Then nBottom = oLS.StartY
                     End If
-                    If oGS.SegmentType = SegmentTypes.LineSegment Then
+                    If oGS.SegmentType = SegmentTypes.Line Then
                         oLS = oGS
                         If oLS.EndX > nRight Then nRight = oLS.EndX
                         If oLS.EndY > nTop Then nTop = oLS.EndY

@@ -19,11 +19,6 @@ namespace WeltaRia
         AutoAdvance = 9,
         Highlight = 10,
         None = 11,
-        // Named by the graphic DEC screen (132's FormMain).
-        ClearQuestions = ClearQuestionFocus,
-        LatestUnit = SelectFirstWindowSet,
-        LatestMull = SelectFirstWrapping,
-        All = SelectAllUnits,
         // Named by 132's steps configurator (appended).
         Both = 12,
         NoError = 13

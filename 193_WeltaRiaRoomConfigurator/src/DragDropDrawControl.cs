@@ -178,7 +178,7 @@ namespace WeltaRia.RoomConfigurator
     void zaldetiaGrid1_AfterSelected(object sender, EventArgs e)
     {
       int WindowSetID = -1;
-      CustomLocation CustomUnitInclusionLocation = CustomLocation.Unselected;
+      CustomLocation CustomUnitInclusionLocation = CustomLocation.None;
       bool Opposite = false;
 
       if (GridSelectionChanged != null)
@@ -329,7 +329,7 @@ namespace WeltaRia.RoomConfigurator
 
         // Invoked without a null check, unlike the selection handler, so a subscriber is required
         // here.
-        GridSelectionChanged(-1, CustomLocation.Unselected, false);
+        GridSelectionChanged(-1, CustomLocation.None, false);
 
         // the window group is now dirty because a window set has been added and the window group should be rebuilt
         m_bWGDirty = true;
@@ -785,14 +785,14 @@ namespace WeltaRia.RoomConfigurator
 
           foreach (Dimension d in m_oWG.Dimensions)
           {
-            // Explicit Columns or Rows dimensions win; either one that is missing is taken from
+            // Explicit WallPanelCount or WallRowCount dimensions win; either one that is missing is taken from
             // the highest grid position used by the sets.
-            if (d.MeasurementKind == MeasurementTypes.Columns)
+            if (d.MeasurementKind == MeasurementTypes.WallPanelCount)
             {
               UseExplicitCols = true;
               cols = Convert.ToInt32(d.Value);
             }
-            else if (d.MeasurementKind == MeasurementTypes.Rows)
+            else if (d.MeasurementKind == MeasurementTypes.WallRowCount)
             {
               UseExplicitRows = true;
               rows = Convert.ToInt32(d.Value);
@@ -995,18 +995,18 @@ namespace WeltaRia.RoomConfigurator
         // set the grid positions of the windowset
         ws.GridPositions = gpl;        
         
-        // Both branches force Facing to Left unless the set is NotFacing; only the start-X flag
+        // Both branches force Facing to Left unless the set is NotSupported; only the start-X flag
         // depends on the column.
         if (!ws.GridPositions.InColumnZero())
         {
-          if (ws.Facing != FacingTypes.NotFacing)
+          if (ws.Facing != FacingTypes.NotSupported)
             ws.Facing = FacingTypes.Left;          
           // set the distance between the above and we are set
           ws.ShowStartXInDec = true;
         }
         else
         {
-          if (ws.Facing != FacingTypes.NotFacing)
+          if (ws.Facing != FacingTypes.NotSupported)
             ws.Facing = FacingTypes.Left;
         }
 

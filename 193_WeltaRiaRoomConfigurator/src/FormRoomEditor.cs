@@ -74,7 +74,7 @@ namespace WeltaRia.RoomConfigurator
 		/// and -1 do not.
 		/// </summary>
 		private int m_iNeighborWindowSetID = -1;
-		private CustomLocation m_eCustomUnitInclusionLocation = CustomLocation.Current;
+		private CustomLocation m_eCustomUnitInclusionLocation = CustomLocation.None;
 		private bool m_bCustomUnitInclusionOpposite = false;
 		private bool m_bShownOnce = false;
 
@@ -190,7 +190,7 @@ namespace WeltaRia.RoomConfigurator
 			productTreeAndImagesControl1.Initialize(m_oAppConfig, false);
 			dragDropDrawControl1.Initialize(m_oAppConfig, m_oARoom);
 			this.m_iNeighborWindowSetID = -1;
-			this.m_eCustomUnitInclusionLocation = CustomLocation.Current;
+			this.m_eCustomUnitInclusionLocation = CustomLocation.None;
 			this.m_bCustomUnitInclusionOpposite = false;
 			// Both caches hold at most one entry per wall.
 			m_oDECForms = new Dictionary<Guid, object>(m_oARoom.Walls.Count);
@@ -344,7 +344,7 @@ namespace WeltaRia.RoomConfigurator
 		{
 			// -1 resets the product tree. Because it is not above 0, HandleSelectedItem also stops
 			// filtering by a neighbor.
-			dragDropDrawControl1_GridSelectionChanged(-1, CustomLocation.Current, false);
+			dragDropDrawControl1_GridSelectionChanged(-1, CustomLocation.None, false);
 
 			dragDropDrawControl1.Enabled = bEnable;
 			this.productTreeAndImagesControl1.SetImagesVisible(bEnable);
@@ -734,7 +734,7 @@ namespace WeltaRia.RoomConfigurator
 					WeltaRia.Data.TreeNodeData tnd = (WeltaRia.Data.TreeNodeData)node.Tag;
 					TreeNodeInTree tnit = new TreeNodeInTree();
 					tnit.DisplayName = node.Header.ToString();
-					tnit.Type = ProductTreeImageType.Level;
+					tnit.Type = ProductTreeImageType.TreeNode;
 					tnit.TreeNode = node;
 					string sImageRelativePath = tnd.ImageRelativePath;
 					// Nodes without an image path are still listed, just without image paths set.

@@ -121,7 +121,7 @@ namespace WeltaRia.RoomConfigurator
                         // A PanelCountChanged subscriber vetoes the new count by returning false.
                         // Unparsable input falls back to the stored value, so the subscriber then
                         // sees the count unchanged.
-                        if (oT.oD.MeasurementKind == MeasurementTypes.PanelCountMeasurement &&
+                        if (oT.oD.MeasurementKind == MeasurementTypes.WallPanelCount &&
                             PanelCountChanged != null)
                         {
 
@@ -144,7 +144,7 @@ namespace WeltaRia.RoomConfigurator
                                 bApplyChange = false;
                             }
                         }
-                        else if (oT.oD.MeasurementKind == MeasurementTypes.RowCountMeasurement)
+                        else if (oT.oD.MeasurementKind == MeasurementTypes.WallRowCount)
                         {
                             try
                             {
@@ -307,7 +307,7 @@ namespace WeltaRia.RoomConfigurator
                 {
                     // Every rebuild reports each panel count to PanelCountChanged, hidden ones
                     // included. The return value is ignored here.
-                    if (d.MeasurementKind == MeasurementTypes.PanelCountMeasurement && PanelCountChanged != null)
+                    if (d.MeasurementKind == MeasurementTypes.WallPanelCount && PanelCountChanged != null)
                     {
                         PanelCountChanged(Convert.ToInt32(d.Value));
                     }

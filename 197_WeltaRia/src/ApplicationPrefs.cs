@@ -40,13 +40,9 @@ namespace WeltaRia
             StepConfigurator,
             // Named by the configurator's screens (132).
             AllCombined = 6,
-            Combined = CombinedProductSelectionAndDEC,
             DpiSensitive = 7,
             ListInExpanders = 8,
-            // Named by the graphic DEC screen (132's FormMain).
-            NewThreeColumns = Graphical,
             // Named by 132's steps configurator (appended).
-            Steps = StepConfigurator,
             SplitThreeLeft = 9
         }
         /// <summary>
@@ -59,16 +55,8 @@ namespace WeltaRia
             AcceptClose,
             AcceptNew,
             AcceptCopy,
-            // Named by the older DEC controls (243).
-            AcceptAndClose = AcceptClose,
-            AcceptAndNew = AcceptNew,
-            AcceptAndCopy = AcceptCopy,
             // Named by the configurator's screens (132).
-            AutoNone = 4,
-            // Named by the graphic DEC screen (132's FormMain).
-            CancelAndClose = AcceptClose,
-            CancelAndCloseNew = AcceptNew,
-            CancelAndCloseCopy = AcceptCopy
+            AutoNone = 4
         }
 
         Size m_szDEC, m_szWrap;

@@ -21,13 +21,11 @@ namespace WeltaRia
         System, Mirroring, Unknown, Individual, Default, None, BACKEND,
         Custom,
         Application, Conflicting, XML, PartNumberGlobalChange,
-        AppliedStandard = Standard,
-        DefaultConfiguratorPreference = Preferences,
-        OrderUpdate = GlobalChanges,
+        OrderUpdate = 133,
         SpecSource = BACKEND,
         LayoutEngine = Default,
         LeftHand = Default,
-        Either = User,
+        Either = 134,
         NA = None,
         // Members the business logic names (appended).
         Back_End = BACKEND,
@@ -43,8 +41,6 @@ namespace WeltaRia
         UserSelection = 28,
         // The PK constants library names the sales answer (appended).
         Sales = 29,
-        // 165's name for a question nobody answered.
-        NotAnswered = UnAnswered,
         // Members the PK libraries name (appended).
         Manual = 30, ObjectCoded, ADP, Default_Assembly, Drafter, Designer, Program, AutoSynch, Macro,
          EngineValidation, PKManaged,
@@ -85,8 +81,6 @@ namespace WeltaRia
         pkSystem = 115,
         // 059's standard-window filter marks the answers a standard keeps (appended).
         CatalogDefaultAssignment = 116,
-        // 165's MullControlB names the one at the panel and the program's own checks.
-        Operator = User, Client = Code,
         // 059's ConfiguratorEDI: the answers an order brings in (appended).
         EDI = 117,
         // Named by the older DEC controls (243).
@@ -106,7 +100,6 @@ namespace WeltaRia
         ApplicationObject = 126,
         BusinessLogic = 127,
         Dealer = 128,
-        GlobalChange = GlobalChanges,
         Line = 129,
         QAAPI_RuleImportser = 130,
         SpecialEvent = 131,
@@ -129,12 +122,6 @@ namespace WeltaRia
     {
         Original,
         Internationalized,
-        Classic = Original,
-        Pivot = Original,
-        Format2 = Original,
-        Modernized = Internationalized,
-        Normalized = Internationalized,
-        Unicode = Internationalized
     }
     
     public enum AttributesTableType
@@ -164,12 +151,6 @@ namespace WeltaRia
         SpecialConfigurator,
         SpecialConfigurator_EW,
         SpecialConfigurator_LiteApp,
-        ExtensibleMull = ExtensibleMullQuestion,
-        GrilleApp = GrilleAppQuestion,
-        GrillePattern = GrillePatternQuestion,
-        Grille = GrilleQuestion,
-        Question = WindowQuestion,
-        Wrapping = WrappingQuestion,
         // Members the business logic names (appended).
         GrilleDetailsQuestions = 15,
         GrilleTypeQuestion = 16,
@@ -197,10 +178,7 @@ namespace WeltaRia
         StartYMop = 22,
         // Named by the older DEC controls (243).
         PreMay2017 = 23,
-        Version2015 = 24,
-        // Named by the classic graphic DEC screen (132's FormMain): the first version, and none set.
-        PriorTo25Aug2008 = Original,
-        Unknown = None
+        Version2015 = 24
     }
 
     public enum CommonLock
@@ -212,8 +190,6 @@ namespace WeltaRia
         SetToValue,
         AutoScale,
         Confirmation, UseLockingProperty,
-        AlwaysLocked = Locked,
-        AlwaysUnLocked = Unlocked,
         // Members the business logic names (appended).
         LockCommon = 8,
         OnCommon = 9,
@@ -243,11 +219,7 @@ namespace WeltaRia
         Manual,
         CalculatedNonEditable,
         SometimesVisible, CommonIfPossible, VisibleInBothCommonOnly, ClearAlwaysVisible, ClearSometimesVisible, ExistenceOnly,
-        Relevant = AlwaysDisplay,
-        AlwaysVisible = AlwaysDisplay,
-        NeverVisible = NeverDisplay,
         // Members the business logic names (appended).
-        ALWAYS_DISPLAY = AlwaysDisplay,
         Common = 14,
         Display = 15,
         ReadyOnly = 16,
@@ -309,17 +281,8 @@ namespace WeltaRia
         Side,
         Both,
         None,
-        Upper = Top,
-        Side1 = Top,
-        Lower = Side,
-        Side2 = Side,
-        All = Both,
         // 165's side-by-side form names the sides a set is added on (appended).
         Left = 4, Right,
-        // Named by the room configurator (193): no side chosen yet.
-        Unselected = None,
-        // The room editor's name for the same (its product tree reset).
-        Current = None
     }
     
     public enum DaylightOpeningOffsetType
@@ -378,8 +341,6 @@ namespace WeltaRia
         NotSet = 0,
         Glass,
         Slab,
-        GlassDefinitionSize = Glass,
-        MainGlass = Glass,
         // Members the PK libraries name (appended).
         EDSQuestion = 6,
     }
@@ -410,10 +371,8 @@ namespace WeltaRia
         DoNotChange,
         Exterior,
         Interior,
-        Unknown = NotSupported,
-        // Named by the room configurator (193).
-        NotFacing = NotSupported,
-        Paired = NotSupported,
+        // Named by the remote data access (018): the facing of paired units (appended).
+        Paired = 5186,
         // Members the business logic names (appended).
         Backface = 6,
         DoesNotFace = 7,
@@ -468,10 +427,7 @@ namespace WeltaRia
         Available = 1,
         NotSpecified = 2,
         InsideHardware = 3,
-        ShowBoth = 4,
-        Default = NotSpecified,
-        Exclusion = Unavailable,
-        NonFlankerSizeAvailable = Available
+        ShowBoth = 4
     }
 
     public enum GeneralShapeTypesApp
@@ -821,8 +777,6 @@ namespace WeltaRia
         horzmisc,
         sill,
         Both,
-        MT_CallHeight = CalloutHeight,
-        MT_CallWidth = CalloutWidth,
         // Members the business logic names (appended).
         ActualWidthMeasurement = 51,
         CallHeight = 52,
@@ -930,12 +884,6 @@ namespace WeltaRia
         // 059's ConfiguratorEDI names the kinds of a size it takes from an order (appended).
         Max = 269,
         Actual = 270,
-        // Named by the room configurator (193).
-        PanelCountMeasurement = 271,
-        RowCountMeasurement = 272,
-        // The room's wall grid names them so too.
-        Columns = PanelCountMeasurement,
-        Rows = RowCountMeasurement,
         // Named by the configurator's screens (132).
         Call1 = 273,
         Call2 = 274,
@@ -991,10 +939,6 @@ namespace WeltaRia
         Answered,
         Best,
         NotQuestion,
-        Dynamic = FreeNumeric,
-        Numeric = FreeNumeric,
-        Standard = MultiChoiceNumeric,
-        Options = MultiChoiceNumeric,
         // Members the PK libraries name (appended).
         Incremental = 17,
     }
@@ -1021,9 +965,6 @@ namespace WeltaRia
         Sash,
         Vertical,
         Wrap,
-        CurrentRow = AlignedWith,
-        Height = AlignedWith,
-        Dynamic = Custom,
         Unknown = None,
         // Members the business logic names (appended).
         CustomMull = 19,
@@ -1046,6 +987,8 @@ namespace WeltaRia
         Stacked = 2481,
         // Members the PK libraries name (appended): no mull type.
         X = 2482,
+        // Named by the local data access (018): the type a mull loaded from the database starts with (appended).
+        Dynamic = 2483,
     }
 
     /// <summary>
@@ -1077,8 +1020,6 @@ namespace WeltaRia
         Intelligent,
         PKManaged,
         SingleFrame,
-        StandardStack = StandardStacking,
-        SidebySide = AddSideBySide,
         // Members the business logic names (appended).
         CustomMulling = 10,
         DesignWindows = 11,
@@ -1102,9 +1043,6 @@ namespace WeltaRia
         GroupSpecifies = 50,
         NewStyle = 51,
         NoMullsByRoom = 52,
-        // 165's names: the custom mulling grid's manual mulling from the database, and mulling by the sites picked side by side.
-        DatabaseDrivenManualMulling = CustomMullingGrid,
-        EmailMulling = AddSideBySide,
         // Named by the configurator's screens (132).
         LHRHMulling = 53,
         MullTemporaryMain = 54,
@@ -1117,12 +1055,7 @@ namespace WeltaRia
         // and a removal, which is no group's workflow.
         Mulling = CustomMulling,
         UnitRemoval = 60,
-        // Named by the classic graphic DEC screen (132's FormMain): no workflow yet, stacking, the custom mulling grid
-        // (FormSideBySideWindowSets), side by side; and a first-time state that nothing sets.
-        WorkflowNotChosen = NotSet,
-        WorkflowChosen_Step = StandardStacking,
-        WorkflowChosen_Mull = CustomMullingGrid,
-        WorkflowChosen_SideBySide = AddSideBySide,
+        // Named by the classic graphic DEC screen (132's FormMain): a first-time state that nothing sets.
         WorkflowChosen_FirstTime = 61,
         // Named by 059's window and door configurator (appended).
         StainedGlassText = 62,
@@ -1208,23 +1141,6 @@ namespace WeltaRia
         DetermineFromPKVersion,
         DBDriven,
         FromPK,
-        CLEAR_TEXT_XML = DBDriven,
-        DBContent = DBDriven,
-        DBRetrieved = DBDriven,
-        Database = DBDriven,
-        USE_DB = DBDriven,
-        tSQLHelperFunctions = DBDriven,
-        PKDataMethods_SQLCE = DBDriven,
-        Local = DBDriven,
-        GetSQLReady = DBDriven,
-        RAPTOR_DB = FromPK,
-        Injected = FromPK,
-        PKDataMethods_Injected = FromPK,
-        FullyPKGenerated = FromPK,
-        PKDLL = FromPK,
-        USE_XML = FromPK,
-        DLLBusinessLogic = FromPK,
-        PackageKiteObject = FromPK
     }
 
     public enum ParametricItemType
@@ -1232,9 +1148,6 @@ namespace WeltaRia
         None,
         StringString,
         StringFloat,
-        // The parametric shapes' names: a text value, and a colour kept as its number.
-        String = StringString,
-        Color = StringFloat,
     }
 
     public enum PerformanceDataVisibility
@@ -1255,11 +1168,7 @@ namespace WeltaRia
         OnValue,
         // Members the PK libraries name (appended).
         Abridged = 6,
-        Extended = 7,
-        // The names the configurator's screens (132) give them.
-        Hide = Never,
-        Optional = OnValue,
-        Show = Always
+        Extended = 7
     }
 
     public enum PerformanceRatingValueType
@@ -1295,8 +1204,6 @@ namespace WeltaRia
         Standard, Bay, Bow, Transom, SingleSidelite, DoubleSidelite, GardenWindow, Stack, SkyWall, CommonFrame, CornerUnit,
         NotSpecified = -1,
         None = NotSpecified,
-        none = NotSpecified,
-        AnyConfiguration = NotSpecified,
         // Members the bill of materials PK library (110, 145, 182) names (appended).
         BayWindow = 2400, BoxToBox, BoxToBoxModular, Composite, Double, Double_Jamb_Assembly, ECPConfiguration, Fixed,
         FixedMullion, HorizontalSlider, Hybrid_Bow, Mull, Mulled, MultiDepth, MultiPanel_C_Shape, no_sidelites,
@@ -1413,8 +1320,6 @@ namespace WeltaRia
         pcCornerUnit = 2611,
         pcMulticar4Panel = 2612,
         systemupgrade = 2613,
-        // Named by 147's BOM generator logic (appended).
-        NotApplicable = NotSpecified, AnyType = NotSpecified,
         // Members the PK libraries name (appended).
         TSW_MSW_MH = 2787,
         // Members the brickmould PK library (008, 184) names (appended).
@@ -3089,14 +2994,6 @@ namespace WeltaRia
         WindowsetXML,
         WindowSetNoXML,
         FullyConfigured,
-        WindowStandards = WindowsetXML,
-        WSQC = WindowsetXML,
-        MiscItems = WindowSetNoXML,
-        WSQC2 = WindowSetNoXML,
-        UnconfiguredQuickCode = Normal,
-        Standard = Normal,
-        FullyConfiguredQuickCode = FullyConfigured,
-        WindowSetStandard = FullyConfigured,
         // Members the business logic names (appended).
         Standard2 = 4,
         WindowGroup = 5,
@@ -3106,12 +3003,9 @@ namespace WeltaRia
         Parts = 8,
         // Named by the configurator's screens (132).
         ViewCode = 9,
-        // Named by 059's window and door configurator: the window set with its XML standard, the window set with its
-        // second standard, and a normal code whose width is its number wide.
+        // Named by 059's window and door configurator: a window group's code, and the window set with its second standard.
         WG = WindowGroup,
-        WIDTH = Normal,
-        WINDOW = Standard2,
-        WS = WindowsetXML
+        WINDOW = Standard2
     }
 
     public enum RatingComparisonType
@@ -3185,9 +3079,6 @@ namespace WeltaRia
     {
         Line,
         Radius,
-        // The parametric shapes' names (appended).
-        LineSegment = Line,
-        RadiusSegment = Radius,
         // Members the bill of materials PK library (110, 145, 182) names (appended).
         Arc = 2400,
         // Members the PK libraries name (appended).
@@ -3211,18 +3102,10 @@ namespace WeltaRia
         Custom,
         CenterDualMullWithOneWindow,
         Stacked,
-        None = NotSet,
-        SideBySide = OneWide,
-        MatchProportions = MatchLowerUnit,
-        CustomAlignment = Custom,
         // Members the business logic names (appended).
-        One_Wide = OneWide,
         BottomCenter = 6,
         Match = 7,
-        // 165's name for matching the lower unit (its stacking rules preselect Match for it).
-        Inline = MatchLowerUnit,
-        // 165's product selection form's names for the two mull-up flows: the new unit one wide, or as wide as the lower unit.
-        LeftToRight = One_Wide,
+        // 165's product selection form's name for the mull-up flow that makes the new unit as wide as the lower unit.
         RightToLeft = Match,
         // Members the PK libraries name (appended).
         Auto = 22,
@@ -3250,18 +3133,11 @@ namespace WeltaRia
     {
         WindowBased,
         DimensionBased,
-        WindowSetStandard = WindowBased,
-        WindowSetStandards = WindowBased,
-        StandardSet = DimensionBased,
-        Stack = DimensionBased,
-        GroupStandards = DimensionBased,
         // Members the business logic names (appended).
         WindowGroupStandard = 2,
         windowset = 3,
         // Named by 165's standard images generator.
-        NewWindow = 4,
-        // Named by 073's unit test run: a window set standard, applied from its stored XML (appended).
-        Standard = WindowBased
+        NewWindow = 4
     }
 
     public enum StandardWindowLocations
@@ -3323,14 +3199,9 @@ namespace WeltaRia
         TipToTipLayer = 14,
         Panel = 15,
         Insert = 16,
-        // A unit that is no sub-unit, under the names the parts use: the value its producers give it (a window's
-        // templates, WindowTemplateCombo, are a sub-unit's only when their type is not NotSpecified).
-        None = NotSpecified, Normal = None,
         SubUnit = 19,
-        Unknown = NotSpecified,
         // Members the business logic names (appended).
         Fixed = 20,
-        NotSubUnit = NotSpecified,
         // Members the PK libraries name (appended).
         Frame = 22,
         StileRailDoor = 23,
@@ -3340,11 +3211,10 @@ namespace WeltaRia
         // Members the PK libraries name (appended).
         StileAndRailRail = 2401, Secondary, Bar, ContainingADP, GlassSubUnitType, SubSillPanel, SnRConfigurationPanel,
          SRContinuousIntermediateRail, Glass_Panel, SRIntermediateStile, Wood_Panel, Leaf,
-        // Members the PK libraries name (appended); NotSet, Window, NormalWindow and Unit are the unit itself, which
-        // they walk up to from its sub-units or tell from them.
-        Light = 2413, stInvalid, kUnHandledEntities, mbrUnspecified, UNDEFINED, suNone, NotApplicable, NotSet = NotSpecified,
+        // Members the PK libraries name (appended).
+        Light = 2413, stInvalid, kUnHandledEntities, mbrUnspecified, UNDEFINED, suNone, NotApplicable,
          NullSubUnitTypes = 2421, unitUndefined, UseActualValue, INVALID, eAdd, UnSet, NoSubUnits, NA, Slider, GrillePanel,
-         Grill, Window = NotSpecified, NoSubUnitType = 2433, NotDefined, sbNone, un_NA, UNSPECIFIED, DM, seNoSubUnit, NULL,
+         Grill, NoSubUnitType = 2433, NotDefined, sbNone, un_NA, UNSPECIFIED, DM, seNoSubUnit, NULL,
          Nothing,
          ePKGlass, SubUnitType_NA, sutUnknown, sutNone, sut_Error, yTComponentsAndHw, UnitSpecific, eNotSet, oNA,
          DSU_NULL, st_None, _Base_,
@@ -3400,7 +3270,6 @@ namespace WeltaRia
         MullSpace = 2542,
         MulledWindowElement = 2543,
         NoSub = 2544,
-        NormalWindow = NotSpecified,
         OverlayStilelock = 2546,
         PanelOne = 2547,
         ParentWindow = 2548,
@@ -3448,7 +3317,6 @@ namespace WeltaRia
         ThruboltsBarLock = 2590,
         TopRail = 2591,
         TransomLite = 2592,
-        Unit = NotSpecified,
         VSP_ConfigurationPanel = 2594,
         VSP_ContinuousRail = 2595,
         VSP_Panel = 2596,
@@ -3476,7 +3344,6 @@ namespace WeltaRia
         None = 0,
         Main = 1,
         Mulled = 2,
-        Unknown = None,
         // Members the business logic names (appended).
         AssessmentOnly = 3,
         OrderEntry = 4,
@@ -3494,12 +3361,9 @@ namespace WeltaRia
         AssessmentWithoutConfiguration = 13,
         ClientMachine = 14,
         NewWindow = 15,
-        NotSpecified = None,
-        Nothing = None,
         Plenum = 16,
         QuestionOnly = 17,
         Standard = 18,
-        Undefined = None,
         UpgradeAssessmentDoor = 19
     }
 

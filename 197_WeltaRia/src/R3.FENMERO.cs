@@ -21,9 +21,7 @@ namespace WeltaRia
     public enum FENMEROImportValueTypes
     {
         UseSpecifiedValue = 0,
-        UseSourceValue = 1,
-        Constant = UseSpecifiedValue,
-        MatchedValue = UseSourceValue
+        UseSourceValue = 1
     }
 
     public enum FENMEROImportMatchTypes
@@ -40,12 +38,7 @@ namespace WeltaRia
         LessThan = 6,
         GreaterThan = 7,
         Range = 8,
-        Matched = 9,
-        IsIs = Exact,
-        Begins = StartsWith,
-        Ends = EndsWith,
-        Between = Range,
-        DoesNotMatterDoNotCheck = Any
+        Matched = 9
     }
 
     public enum FENMEROImportSpecialOutputValues

@@ -38,12 +38,9 @@ namespace WeltaRia
         // Named by 059's window and door configurator (appended).
         Assessment = 11,
         CopyFromRoomToqWin = 12,
-        CopyLine = NewFromCopy,
         EDI = 13,
         EditConfiguration = 14,
         EditDesign = 15,
-        EditLine = Edit,
-        NewLine = New,
         Transformation = 16,
         WebWindowSetStandardEdit = 17,
         WebWindowSetStandardNew = 18

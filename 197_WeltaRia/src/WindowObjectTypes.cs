@@ -40,10 +40,6 @@ namespace WeltaRia
         /// </summary>
         SubUnitTemplate,
         Modular,
-        Window = Normal,
-        WindowSet = Normal,
-        UnitSubwindow = SubUnitTemplate,
-        Widget = SubUnitTemplate,
     }
     #endregion
 }

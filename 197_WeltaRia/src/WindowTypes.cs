@@ -144,13 +144,7 @@ namespace WeltaRia
         ABOVE_SPRINGLINE_QUARTER_ELLIPSE_WITH_WALL_SIDE,
         BELOW_SPRINGLINE_QUARTER_ELLIPSE_WITH_TWO_WALL_SIDES,
         BELOW_SPRINGLINE_QUARTER_ELLIPTICAL_ARCH_WITH_WALL_SIDE,
-        AnyWindow = NotSet,
         // The glass shapes the parametrics name
-        Rectangular = Rectangle,
-        Simple_Opening = Rectangle,
-        RectangularDrop = Rectangle,
-        TransomRectangularWindow = Rectangle,
-        Casement = Rectangle,
         ArchFixed_Single = BELOW_SPRINGLINE_QUARTER_ELLIPTICAL_ARCH_WITH_WALL_SIDE + 1,
         LeftSideOpening,
         RoundTop,
@@ -677,8 +671,6 @@ namespace WeltaRia
         rtTriangleSE = 7457,
         rtTriangleSW = 7458,
         rtTriangleSemicircle = 7459,
-        // Named by 147's BOM generator logic (appended).
-        AnyType = NotSet,
         // Members the PK libraries name (appended).
         Position = 8823,
         SingleHalfCircleHead = 8824,

@@ -270,7 +270,7 @@ Public Class Shutter
             oGlass.oPC.ClearPrimes()
             oGlass.GlassSegments.Clear()
             oGlass.DOSegments.Clear()
-            oGlass.GlassShape = WindowTypes.RectangularDrop
+            oGlass.GlassShape = WindowTypes.Rectangle
             oGlass.StartX = x1
             oGlass.StartY = y1
             oGlass.Width = x2 - x1

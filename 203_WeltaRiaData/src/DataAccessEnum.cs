@@ -12,12 +12,7 @@ namespace WeltaRia.Data
         
         Mixed,
 
-        None,
-        // Named by 059's window and door configurator (appended).
-        ADataAccess = Local,
-        LocalDbOnly = Local,
-        RemoteDbOnly = Remote,
-        Xml = Remote
+        None
     }
 
     public enum EdgeInterpolation

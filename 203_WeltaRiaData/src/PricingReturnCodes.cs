@@ -41,13 +41,7 @@ namespace WeltaRia.Data
 	NoDimPricingPointExtrapolation,
 	NoDimPricingPointExtrapolation_DiagNotFound,
 	PriceBookHoleOrNoInterpolationPoints,
-	Success = NoRound,
-	WidthRoundedUp = RoundWidth,
-	HeightRoundedUp = RoundHeight,
-	BothRoundedUp = RoundAll,
-	ByWidthNoRound = NoRoundWidth,
-	// The PK libraries' names for a price found (appended), and a lookup of theirs that has no code here.
-	ERR_PK_SUCCESS = Success, kOk = Success, Found = Success, NoErr = Success, NoAdjustment = NoRound,
+	// A lookup result the PK libraries name, which has no code here (appended).
 	Secondary = 25
 	}
 }

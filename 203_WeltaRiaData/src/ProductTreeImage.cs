@@ -104,12 +104,6 @@ namespace WeltaRia.Data
 	    Question = 16,
 	    WebToken = 17,
 	// Named by the configurator's screens (132).
-	LegacyImageStreamBlob = 18,
-	// A product tree node's image by the names 165 and 193 give it.
-	ProductTreeNode = TreeNode,
-	Level = TreeNode,
-	// Named by the configurator's screens (132).
-	Parts = PartTreeNode,
-	Series = SeriesFamily
+	LegacyImageStreamBlob = 18
 	}
 }

@@ -22,10 +22,6 @@ namespace WeltaRia.Data
 
 	/// <summary>No rounding is requested before the lookup.</summary>
 	None = 5,
-	RoundAccordingToHeightWeighedAverage = Height,
-	RoundAccordingToWidthWeighedAverage = Width,
-	RoundUpHeightAccordingToHeightWeighedAverage = HeightRoundAll,
-	RoundUpWidthAccordingToHeightWeighedAverage = WidthRoundAll,
 	NeitherRoundFirst = None
 	}
 }

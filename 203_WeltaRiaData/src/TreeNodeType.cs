@@ -37,7 +37,6 @@ namespace WeltaRia.Data
 
 	/// <summary>Series Family</summary>
 	SeriesFamily = 10,
-	WindowSet = Windowset,
 	    // Members the business logic names (appended).
 	    CatalogGroupingTreeNode = 11,
 	    CatalogWindowSetTreeNode = 12,
@@ -69,12 +68,12 @@ namespace WeltaRia.Data
 	FilterMyFavorite = 37,
 	    // Named by the configurator's image overlay searchers (132).
 	    Dimension = 38,
-	    Series = SeriesFamily,
 	    // Named by the configurator's screens (132).
 	    BranchQuestion = 39,
 	    FinalSelection = 40,
 	    ModelBrand = 41,
-	    Window = Windowset
+	    // A window's node, which 132's configurator tells from a windowset's (appended).
+	    Window = 42
 	}
 
 }

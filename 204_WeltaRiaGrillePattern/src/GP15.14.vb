@@ -132,7 +132,7 @@ Partial Public Class GP15
                                 If oGlass.GlassShape = WindowTypes.ZFrameHalfCircleTransom OrElse oGlass.GlassShape = WindowTypes.ZFrameCircleTransom OrElse oGlass.GlassShape = WindowTypes.ZFrameSteppedHalfCircle OrElse oGlass.GlassShape = WindowTypes.ZFrameCircleSpringline Then
                                     Dim bParallelRadius As Boolean = False
                                     For Each GrilleSegi In GBI.GrilleBarSegments
-                                        If GrilleSegi.SegmentType = SegmentTypes.RadiusSegment Then
+                                        If GrilleSegi.SegmentType = SegmentTypes.Radius Then
                                             bParallelRadius = True
                                             ' A radius segment whose centre is 1/32 or more from
                                             ' the bar's centre marks an offset arc, and the whole

@@ -89,7 +89,7 @@ Partial Public Class GP15
                 End If
                 If oSegmentList IsNot Nothing Then
                     For Each oSegment In oSegmentList
-                        If oSegment.SegmentType = SegmentTypes.RadiusSegment Then
+                        If oSegment.SegmentType = SegmentTypes.Radius Then
                             oRadiusSegment = oSegment
                             ' cant figure out why endAngle was  6.2814399779275918 when EndAngle should be  6.281439977927592
                             If oRadiusSegment.EndAngle >= 6.281439977927592 Then

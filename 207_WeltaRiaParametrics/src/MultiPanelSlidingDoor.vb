@@ -292,7 +292,7 @@ Public Class MultiPanelSlidingDoor
             oGlass.GlassSegments.Clear()
             oGlass.DOSegments.Clear()
 
-            oGlass.GlassShape = WindowTypes.Casement
+            oGlass.GlassShape = WindowTypes.Rectangle
             'Glass Outlines based on Code above
             'Step 1: Store Start Coordinates (Bottom Left),  Width and Height of the Glass
             oGlass.StartX = UsableOpeningStartX

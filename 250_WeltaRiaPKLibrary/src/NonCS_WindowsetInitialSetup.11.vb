@@ -491,10 +491,10 @@ Partial Public Class NonCS_WindowsetInitialSetup
         End If
 
         ' Door templates take precedence over transom templates. A door-template window with
-        ' SubUnitType None gets no ADP and is never tried as a transom.
+        ' SubUnitType NotSpecified gets no ADP and is never tried as a transom.
         If UseEdsAdpAsDoor(SourceWindow.CurrentTemplates) Then
             Select Case SourceWindow.SubUnitType
-                Case SubUnitTypes.None
+                Case SubUnitTypes.NotSpecified
                     Adp = Nothing
                 Case Else
                     Adp = New EdsDoorAdp

@@ -37,7 +37,7 @@ Partial Public Class NonCS_WindowsetInitialSetup : Inherits VSAPKLibrary
                 ' A window that is itself a sub-unit gets one glass name taken from its own
                 ' sash or slab name, e.g. "Right Center Sash" gives "Right Center Glass".
                 ' Names not listed give "Glass".
-                If Not window.SubUnitType = SubUnitTypes.None Then
+                If Not window.SubUnitType = SubUnitTypes.NotSpecified Then
                     subUnitNames = New String(-1) {}
                     Select Case window.SubUnitName
                         Case "Left Center Slab", "Left Center Sash"
@@ -242,7 +242,7 @@ Partial Public Class NonCS_WindowsetInitialSetup : Inherits VSAPKLibrary
             Case SubUnitTypes.SASH
                 ' A window that is itself a sub-unit always gets a single "Sash", whatever its
                 ' own name.
-                If Not window.SubUnitType = SubUnitTypes.None Then
+                If Not window.SubUnitType = SubUnitTypes.NotSpecified Then
                     subUnitNames = New String() {"Sash"}
                     Return subUnitNames
                 Else

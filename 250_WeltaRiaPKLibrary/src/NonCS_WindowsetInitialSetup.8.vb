@@ -40,7 +40,7 @@ Partial Public Class NonCS_WindowsetInitialSetup
                             ' Only a window with no subunit type asks for the real slab count. Any
                             ' subunit counts as a single slab.
                             Select Case window.SubUnitType
-                                Case SubUnitTypes.None
+                                Case SubUnitTypes.NotSpecified
                                     iNumberOfSlabs = SetEntryDoorSlabCount(wndEntryDoorMainWindow)
                             End Select
 

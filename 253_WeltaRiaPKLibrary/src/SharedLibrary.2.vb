@@ -874,7 +874,7 @@ Partial Public Class SharedLibrary
             Case DimensionSets.Frame
                 If unit IsNot Nothing Then
                     'Walk up to the main unit
-                    While unit.SubUnitType <> SubUnitTypes.None
+                    While unit.SubUnitType <> SubUnitTypes.NotSpecified
                         unit = unit.ParentWindow
                     End While
 

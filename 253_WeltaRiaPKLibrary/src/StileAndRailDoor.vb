@@ -102,7 +102,7 @@ Public Class StileAndRailDoor
 
     Public Overrides ReadOnly Property SubUnitType() As SubUnitTypes
         Get
-            Return SubUnitTypes.NONE
+            Return SubUnitTypes.NotSpecified
         End Get
     End Property
 

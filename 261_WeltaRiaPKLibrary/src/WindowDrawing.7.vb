@@ -238,7 +238,7 @@ goToDraw:
                                     Dim LineSeg As LineSegment
                                     Dim RadSeg As RadiusSegment
                                     For Each sg In oGrilleBar.GrilleBarSegments
-                                        If sg.SegmentType = SegmentTypes.LineSegment Then
+                                        If sg.SegmentType = SegmentTypes.Line Then
                                             LineSeg = CType(sg, LineSegment)
                                             segLength = Math.Sqrt(Math.Pow(LineSeg.StartX - LineSeg.EndX, 2) + Math.Pow(LineSeg.StartY - LineSeg.EndY, 2))
                                         Else    'radius segment
@@ -248,7 +248,7 @@ goToDraw:
                                         If segLength > curLength Then
                                             curLength = segLength
                                             Grille(h).Length = curLength
-                                            If sg.SegmentType = SegmentTypes.LineSegment Then
+                                            If sg.SegmentType = SegmentTypes.Line Then
                                                 Grille(h).StartX = LineSeg.StartX
                                                 Grille(h).StartY = LineSeg.StartY
                                                 Grille(h).EndX = LineSeg.EndX
@@ -529,7 +529,7 @@ goToDraw:
                                 ' length. An arc segment's length is |EndAngle · Radius|, with
                                 ' EndAngle read as radians.
                                 For Each sg In oGrilleBar.GrilleBarSegments
-                                    If sg.SegmentType = SegmentTypes.LineSegment Then
+                                    If sg.SegmentType = SegmentTypes.Line Then
                                         LineSeg = CType(sg, LineSegment)
                                         segLength = Math.Sqrt(Math.Pow(LineSeg.StartX - LineSeg.EndX, 2) + Math.Pow(LineSeg.StartY - LineSeg.EndY, 2))
                                     Else    'radius segment
@@ -539,7 +539,7 @@ goToDraw:
                                     If segLength > curLength Then
                                         curLength = segLength
                                         CRGrille(h).Length = curLength
-                                        If sg.SegmentType = SegmentTypes.LineSegment Then
+                                        If sg.SegmentType = SegmentTypes.Line Then
                                             CRGrille(h).StartX = LineSeg.StartX
                                             CRGrille(h).StartY = LineSeg.StartY
                                             CRGrille(h).EndX = LineSeg.EndX

@@ -48,7 +48,7 @@ Partial Public Class WindowDrawing
         'get the parallelLines from the grilleBar
         For Each oSeg In oGB.GrilleBarSegments
             'deal with straight line segments
-            If oSeg.SegmentType() = SegmentTypes.LineSegment And Not oGB.GrilleBarType = GrilleBarTypes.Radial Then
+            If oSeg.SegmentType() = SegmentTypes.Line And Not oGB.GrilleBarType = GrilleBarTypes.Radial Then
                 'Initialize the line segment
                 oLS = CType(oSeg, LineSegment)
                 '(angleBetweenXY does not take into account the angle direction of the line, so it will find twin lines that are in the same line but
@@ -78,7 +78,7 @@ Partial Public Class WindowDrawing
                     oLS2.EndY = oLS.StartY
                     oParallelSegs.Add(oLS2)
                 End If
-            ElseIf oSeg.SegmentType() = SegmentTypes.RadiusSegment Then 'deal with radius segments
+            ElseIf oSeg.SegmentType() = SegmentTypes.Radius Then 'deal with radius segments
                 'Initialize the radius segment
                 oRS = CType(oSeg, RadiusSegment)
                 'check to see if the radius segment shares the center of the grilleBar
@@ -94,7 +94,7 @@ Partial Public Class WindowDrawing
                         oR1.CenterY = oRS.CenterY
                         oR1.EndAngle = Math.Abs(oRS.EndAngle)
                         oR1.Radius = oRS.Radius
-                        oR1.SegmentType = SegmentTypes.RadiusSegment
+                        oR1.SegmentType = SegmentTypes.Radius
                         oR1.StartAngle = oRS.StartAngle - oR1.EndAngle
                         oParallelSegs.Add(oR1)
                     End If
@@ -104,13 +104,13 @@ Partial Public Class WindowDrawing
 
         'get the bar width
         If oParallelSegs.Count = 2 Then
-            If oParallelSegs(0).SegmentType = SegmentTypes.RadiusSegment And
-            oParallelSegs(1).SegmentType = SegmentTypes.RadiusSegment Then
+            If oParallelSegs(0).SegmentType = SegmentTypes.Radius And
+            oParallelSegs(1).SegmentType = SegmentTypes.Radius Then
                 ' Concentric faces: the width is the difference of the radii. Example: 10 and
                 ' 9.25 give 0.75.
                 BarWidth = Math.Abs(CType(oParallelSegs(0), RadiusSegment).Radius - CType(oParallelSegs(1), RadiusSegment).Radius)
-            ElseIf oParallelSegs(0).SegmentType = SegmentTypes.LineSegment And
-             oParallelSegs(1).SegmentType = SegmentTypes.LineSegment Then
+            ElseIf oParallelSegs(0).SegmentType = SegmentTypes.Line And
+             oParallelSegs(1).SegmentType = SegmentTypes.Line Then
                 ' We solve for L1 parallelLine by calculating the distance from this line to the 2nd line.
                 Dim oSegs(1) As LineSegment
                 oSegs(0) = CType(oParallelSegs(0), LineSegment)

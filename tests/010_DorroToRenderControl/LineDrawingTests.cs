@@ -24,7 +24,7 @@ namespace Suite.Tests
         private static void AddUnit(WindowGroup group, float startX, float width, float height)
         {
             Windowset ws = new Windowset(group.DataAccess);
-            Window w = new Window { SubUnitType = SubUnitTypes.Normal, ID = Guid.NewGuid() };
+            Window w = new Window { SubUnitType = SubUnitTypes.NotSpecified, ID = Guid.NewGuid() };
             foreach (DimensionList dimensions in new[] { ws.Dimensions, w.Dimensions })
                 foreach (Dimension d in new[] { new Dimension("Width", MeasurementTypes.Width, QuestionTypes.Numeric), new Dimension("Height", MeasurementTypes.Height, QuestionTypes.Numeric) })
                 {

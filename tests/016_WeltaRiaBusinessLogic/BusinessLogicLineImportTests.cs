@@ -10,10 +10,10 @@ namespace Suite.Tests
         [Fact]
         public void ImportConditionsMatchByTheirMatchType()
         {
-            Assert.True(BusinessLogicLineImport.StringMatches("Casement", "cas", FENMEROImportMatchTypes.Begins));
-            Assert.False(BusinessLogicLineImport.StringMatches("Casement", "cas", FENMEROImportMatchTypes.Ends));
-            Assert.True(BusinessLogicLineImport.StringMatches(null, "x", FENMEROImportMatchTypes.DoesNotMatterDoNotCheck));
-            Assert.True(BusinessLogicLineImport.StringMatches("20", "", FENMEROImportMatchTypes.Between, "10", "20"));
+            Assert.True(BusinessLogicLineImport.StringMatches("Casement", "cas", FENMEROImportMatchTypes.StartsWith));
+            Assert.False(BusinessLogicLineImport.StringMatches("Casement", "cas", FENMEROImportMatchTypes.EndsWith));
+            Assert.True(BusinessLogicLineImport.StringMatches(null, "x", FENMEROImportMatchTypes.Any));
+            Assert.True(BusinessLogicLineImport.StringMatches("20", "", FENMEROImportMatchTypes.Range, "10", "20"));
             Assert.False(BusinessLogicLineImport.StringMatches("5", "", FENMEROImportMatchTypes.GreaterThan, "5", ""));
             Assert.Throws<ArgumentException>(() => BusinessLogicLineImport.StringMatches("5", "5", FENMEROImportMatchTypes.LessThan));
         }

@@ -19,7 +19,7 @@ namespace Suite.Tests
                 d.Value = d.MeasurementKind == MeasurementTypes.Width ? width : height;
                 ws.Dimensions.Add(d);
             }
-            ws.Windows.Add(new Window { SubUnitType = SubUnitTypes.Normal, ID = Guid.NewGuid() });
+            ws.Windows.Add(new Window { SubUnitType = SubUnitTypes.NotSpecified, ID = Guid.NewGuid() });
             return ws;
         }
 

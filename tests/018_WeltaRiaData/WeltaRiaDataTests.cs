@@ -76,8 +76,8 @@ namespace Suite.Tests
                 "INSERT INTO QuickCode VALUES ('" + quickCode + "', 'EW2', 1, 12, 2)" }, da =>
             {
                 QuickCode first = da.GetQuickCode("EW1"), second = da.GetQuickCode("EW2");
-                Assert.Equal(new object[] { QuickCodeTypes.WindowStandards, standard, 11, 72 }, new object[] { first.QuickCodeType, first.ID, first.WSID, first.BrandID });
-                Assert.Equal(new object[] { QuickCodeTypes.UnconfiguredQuickCode, quickCode, 12, true, 2 },
+                Assert.Equal(new object[] { QuickCodeTypes.WindowsetXML, standard, 11, 72 }, new object[] { first.QuickCodeType, first.ID, first.WSID, first.BrandID });
+                Assert.Equal(new object[] { QuickCodeTypes.Normal, quickCode, 12, true, 2 },
                     new object[] { second.QuickCodeType, second.ID, second.WSID, second.StopAtLayout, second.NumberWide });
                 Assert.Null(da.GetQuickCode("NONE"));
             });

@@ -31,7 +31,7 @@ namespace Suite.Tests
                 new WindowSetData { WSID = 14, NumberWide = 2, Name = "Slider" }
             };
             using (var process = new UnitTestProcess(units, 2, false, false, true, true, false,
-                LocalDataAccessTypes.LocalDatabase, false, CompiledPKDLLTypes.VBNET, null, 0))
+                LocalDataAccessTypes.SQLite, false, CompiledPKDLLTypes.VBNET, null, 0))
             {
                 process.RunConversion();
 

@@ -27,7 +27,7 @@ namespace Suite.Tests
             for (int i = 0; i < 2; i++)
             {
                 Windowset ws = new Windowset(da.Object);
-                ws.Windows.Add(new Window { SubUnitType = SubUnitTypes.Normal, ID = Guid.NewGuid() });
+                ws.Windows.Add(new Window { SubUnitType = SubUnitTypes.NotSpecified, ID = Guid.NewGuid() });
                 group.WindowSets.Add(ws);
             }
             MullWindowGroups line = new MullWindowGroups();

@@ -31,7 +31,7 @@ namespace Suite.Tests
             color.CurrentAnswer = color.Answers[0];
             QuestionGroup options = new QuestionGroup("Options") { BackendName = "Options" };
             options.Questions.Add(color);
-            Window window = new Window { SubUnitType = SubUnitTypes.Normal, ID = Guid.NewGuid() };
+            Window window = new Window { SubUnitType = SubUnitTypes.NotSpecified, ID = Guid.NewGuid() };
             window.QuestionGroups.Add(options);
             Windowset ws = new Windowset(da.Object);
             ws.Dimensions.Add(new Dimension("Width", MeasurementTypes.Width, QuestionTypes.FreeNumeric) { DimensionID = Guid.NewGuid(), Visible = true, Value = 30 });

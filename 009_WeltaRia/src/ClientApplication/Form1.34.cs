@@ -775,10 +775,10 @@ namespace WeltaRia.ClientApplication {
         void WireMultiLevelBomViewerDelegates() {
             // These static delegates capture this form. UnwireMultiLevelBomViewerDelegates sets
             // them back to null.
-            MultiLevelBomViewerParameters.GetAssemblyNames = brandID => GetBomItemNames(brandID, ConfiguratorBomItemTypes.BomItemID_Assembly);
-            MultiLevelBomViewerParameters.GetAssemblyInstructionNames = brandID => GetBomItemNames(brandID, ConfiguratorBomItemTypes.BomItemID_AssemblyInstruction);
-            MultiLevelBomViewerParameters.GetPartNames = brandID => GetBomItemNames(brandID, ConfiguratorBomItemTypes.BomItemId_Part);
-            MultiLevelBomViewerParameters.GetPartInstructionNames = brandID => GetBomItemNames(brandID, ConfiguratorBomItemTypes.BomItemID_PartInstruction);
+            MultiLevelBomViewerParameters.GetAssemblyNames = brandID => GetBomItemNames(brandID, ConfiguratorBomItemTypes.Assembly);
+            MultiLevelBomViewerParameters.GetAssemblyInstructionNames = brandID => GetBomItemNames(brandID, ConfiguratorBomItemTypes.AssemblyInstruction);
+            MultiLevelBomViewerParameters.GetPartNames = brandID => GetBomItemNames(brandID, ConfiguratorBomItemTypes.Part);
+            MultiLevelBomViewerParameters.GetPartInstructionNames = brandID => GetBomItemNames(brandID, ConfiguratorBomItemTypes.PartInstruction);
         }
 
         /// <summary>

@@ -78,7 +78,7 @@ namespace WeltaRia
                         Cursor.Current = Cursors.WaitCursor;
                         LIM = GetConvertor().ConvertRoomToLIMForNewLine(LIM, r, base.KeepOverRidePricing, this.KeepOverriddenCustomerPricing, base.GetConfiguratorVersion(), this.m_iNextMinorLineNumber,true, m_oAppConfigCP);
                         Cursor.Current = Cursors.Default;
-                        this.m_iReturnCode = ConfiguratorReturnCode.ok;
+                        this.m_iReturnCode = ConfiguratorReturnCode.Normal;
                     }
                     else
                     {
@@ -110,7 +110,7 @@ namespace WeltaRia
             // replaced after the editor returns OK.
             Params.LineItemMaster = LIM;
 
-            return this.m_iReturnCode == ConfiguratorReturnCode.ok;
+            return this.m_iReturnCode == ConfiguratorReturnCode.Normal;
         }
 
         public override bool EditLineItemMaster(ConfiguratorLineItemMasterParams Params)

@@ -110,14 +110,14 @@ namespace WeltaRia
         }
 
         /// <summary>
-        /// Only ADataAccess mode, or Mixed mode with a product version loaded (pkversionnum not
-        /// negative) and mixed mode enabled in the app config, may use ADataAccess. Every other
+        /// Only Local mode, or Mixed mode with a product version loaded (pkversionnum not
+        /// negative) and mixed mode enabled in the app config, may use local data access. Every other
         /// mode gets false. In Mixed mode appConfig must not be null.
         /// </summary>
         private bool AllowMixedDataAccessMode(ParadigmPlusAppConfig appConfig)
         {
             // We want to stay in IDataAccess mode.
-            if (this.DataAccessMode == ConfiguratorDataAccessModes.ADataAccess)
+            if (this.DataAccessMode == ConfiguratorDataAccessModes.Local)
             {
                 return true;
             }
@@ -149,20 +149,20 @@ namespace WeltaRia
                 case ConfiguratorDataAccessModes.None:
                     return DataAccessModes.None;
 
-                case ConfiguratorDataAccessModes.ADataAccess:
-                    return DataAccessModes.ADataAccess;
+                case ConfiguratorDataAccessModes.Local:
+                    return DataAccessModes.Local;
 
-                case ConfiguratorDataAccessModes.Xml:
-                    return DataAccessModes.Xml;
+                case ConfiguratorDataAccessModes.Remote:
+                    return DataAccessModes.Remote;
 
-                // Mixed mode falls back to Xml whenever AllowMixedDataAccessMode refuses, for
+                // Mixed mode falls back to Remote whenever AllowMixedDataAccessMode refuses, for
                 // example when pkversionnum is -1.
                 case ConfiguratorDataAccessModes.Mixed:
                     if (this.AllowMixedDataAccessMode(appConfig))
                     {
-                        return DataAccessModes.ADataAccess;
+                        return DataAccessModes.Local;
                     }
-                    return DataAccessModes.Xml;
+                    return DataAccessModes.Remote;
 
                 // A data access mode added to the enum without a case here fails loudly instead of
                 // being treated as None.
@@ -172,7 +172,7 @@ namespace WeltaRia
         }
 
         /// <summary>
-        /// Every mode except None may reach SQL Server, including Xml. Unknown modes throw, as in
+        /// Every mode except None may reach SQL Server, including Remote. Unknown modes throw, as in
         /// GetDataAccessMode.
         /// </summary>
         private bool MayUseSqlServer()
@@ -182,8 +182,8 @@ namespace WeltaRia
                 case ConfiguratorDataAccessModes.None:
                     return false;
 
-                case ConfiguratorDataAccessModes.Xml:
-                case ConfiguratorDataAccessModes.ADataAccess:
+                case ConfiguratorDataAccessModes.Remote:
+                case ConfiguratorDataAccessModes.Local:
                 case ConfiguratorDataAccessModes.Mixed:
                     return true;
 
@@ -193,12 +193,12 @@ namespace WeltaRia
         }
 
         /// <summary>
-        /// Brands come from SQL Server exactly when the effective data access mode is Xml. This
-        /// includes Mixed mode that fell back to Xml.
+        /// Brands come from SQL Server exactly when the effective data access mode is Remote. This
+        /// includes Mixed mode that fell back to Remote.
         /// </summary>
         private bool ShouldLoadBrandsFromSqlServer(ParadigmPlusAppConfig appConfig)
         {
-            return this.GetDataAccessMode(appConfig) == DataAccessModes.Xml;
+            return this.GetDataAccessMode(appConfig) == DataAccessModes.Remote;
         }
 
         /// <summary>
@@ -311,7 +311,7 @@ namespace WeltaRia
             // another configurator type. The first line item is created if the line has none, so
             // the new type has somewhere to be stored. The configurator ID is cleared so the line
             // is no longer tied to this configurator.
-            if (decDialogResult == DecDialogResults.QuickCodeQuote)
+            if (decDialogResult == DecDialogResults.SwitchConfigurator)
             {
                 this.m_iReturnCode = ConfiguratorReturnCode.SwitchConfiguratorType;
                 this.m_sReturnCodeSupplement = form.QuickCodeForSwitch;

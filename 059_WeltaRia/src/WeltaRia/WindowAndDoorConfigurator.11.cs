@@ -88,14 +88,14 @@ namespace WeltaRia
 				// A Transformation takes its targets from the mapping table, so the serialized
 				// series list is loaded only for an ordinary series change. Without it,
 				// GetTargetWSID finds nothing and returns -1.
-				if (syncCon != SynchronizationContext.Transformation)
+				if (syncCon != SynchronizationContext.WindowGroupTransformation)
 				{
 					lSeriesList.LoadSerialization(SeriesList, Old.ParadigmPlusAppConfig.UseProductGroupDates, Old.LibraryObject.clientInfo.ClientID);
 				}
 
 				// A unit with custom mulled windowsets is refused unless this is a Transformation.
 				// It falls to the else branch at the bottom and must be edited by hand.
-				if (!Old.HasCustomMullUnits() || syncCon == SynchronizationContext.Transformation)
+				if (!Old.HasCustomMullUnits() || syncCon == SynchronizationContext.WindowGroupTransformation)
 				{
 					// The old group is drawn before and after the grilles are applied, so its
 					// geometry and grille layout are current before any values are copied from it.
@@ -105,7 +105,7 @@ namespace WeltaRia
 					Old.DrawMe();
 
 					AWindowGroup oCreateWG = null;
-					if (syncCon != SynchronizationContext.Transformation)
+					if (syncCon != SynchronizationContext.WindowGroupTransformation)
 					{
 						oCreateWG = (AWindowGroup)this.GetWindowGroup();
 					}
@@ -124,7 +124,7 @@ namespace WeltaRia
 					oCreateWG.Context = WindowGroupContexts.Transformation;
 
 					SyncWindowGroupObject.SyncWindowgroupData(Old, oCreateWG, LIM.Number, bDebug, bScreensRequired, Old.ParadigmPlusAppConfig.ShowWindowGroupDimensions, syncCon);
-					if (syncCon == SynchronizationContext.Transformation)
+					if (syncCon == SynchronizationContext.WindowGroupTransformation)
 					{
 						SyncWindowGroupObject.SyncWindowgroupPropertiesForTransformation(Old, oCreateWG);
 					}
@@ -141,7 +141,7 @@ namespace WeltaRia
 						// The target WSID comes from one of three sources in order: the
 						// transformation mapping, an explicit SpecificWSID, or the series lookup
 						// followed by the library override. -1 means no target was found.
-						if (syncCon == SynchronizationContext.Transformation)
+						if (syncCon == SynchronizationContext.WindowGroupTransformation)
 						{
 							foreach (TransformationMapping mapping in mappings.Values)
 							{
@@ -177,7 +177,7 @@ namespace WeltaRia
 							break;
 						}
 
-						if (syncCon == SynchronizationContext.Transformation)
+						if (syncCon == SynchronizationContext.WindowGroupTransformation)
 						{
 							AWindowset oWSNew = (AWindowset)dataAccess.GetWindowSet(iNewWSID, false);
 							if (oWSNew != null)
@@ -263,7 +263,7 @@ namespace WeltaRia
 								if (fWidestX != float.MaxValue)
 								{
 									Mull oMNew = null;
-									if (syncCon == SynchronizationContext.Transformation)
+									if (syncCon == SynchronizationContext.WindowGroupTransformation)
 									{
 										// The loop does not break, so if more than one mapping has
 										// this SourceWSID, the last match wins. If none matches,
@@ -314,7 +314,7 @@ namespace WeltaRia
 								if (iLowestY != float.MinValue)
 								{
 									Mull oMNew = null;
-									if (syncCon == SynchronizationContext.Transformation)
+									if (syncCon == SynchronizationContext.WindowGroupTransformation)
 									{
 										foreach (TransformationMapping mapping in mappings.Values)
 										{
@@ -627,7 +627,7 @@ namespace WeltaRia
 						// it is turned back into the quote line.
 						windowgroup = oCreateWG;
 
-						if (syncCon == SynchronizationContext.Transformation)
+						if (syncCon == SynchronizationContext.WindowGroupTransformation)
 						{
 							var transformationParams = new TransformationParameters();
 							transformationParams.SourceWindowGroup = Old;

@@ -75,7 +75,7 @@ namespace WeltaRia
                     CheckPKUpdate = false,
                     Preferences = (oDA.ParadigmPlusAppConfig.ApplyPrefsToLostAnswersOnUpdate) ? m_lPreferences : null,
                     ForCopy = false,
-                    LoadAssessmentConfiguration = TQWinAssessmentTypes.Undefined,
+                    LoadAssessmentConfiguration = TQWinAssessmentTypes.None,
                     UpdateTheWorld = true,
                     ResetIDs = parameters.DoUpdateLinesLogic
                 };

@@ -182,14 +182,14 @@ namespace WeltaRia
                 // sizes are set.
                 if (qLevelMinTouse != int.MinValue)
                 {
-                    BusinessLogicGlobalChanges.ApplyGlobalChangesToWindowQuestions(windowgroup, attributes, null, true, true, true, ref addDetailedResultInfo, ref hasError, results, true, int.MinValue, qLevelMinTouse, null, resetAnsweredBy, ref affectedWindowGroups, AnsweredBy.GlobalChange);
+                    BusinessLogicGlobalChanges.ApplyGlobalChangesToWindowQuestions(windowgroup, attributes, null, true, true, true, ref addDetailedResultInfo, ref hasError, results, true, int.MinValue, qLevelMinTouse, null, resetAnsweredBy, ref affectedWindowGroups, AnsweredBy.GlobalChanges);
                 }
 
                 //Need to stop at group where x-dim resides
                 if (grilleQGrplevel < dimensionGrplevel)
                 {
-                    BusinessLogicGlobalChanges.ApplyGlobalChangesToGrilles(windowgroup, attributes, null, true, true, ref addDetailedResultInfo, ref hasError, results, true, null, resetAnsweredBy, AnsweredBy.GlobalChange);
-                    BusinessLogicGlobalChanges.ApplyGlobalChangesToWindowQuestions(windowgroup, attributes, null, true, true, true, ref addDetailedResultInfo, ref hasError, results, true, grilleQGrplevel, dimensionGrplevel, null, resetAnsweredBy, ref affectedWindowGroups, AnsweredBy.GlobalChange);
+                    BusinessLogicGlobalChanges.ApplyGlobalChangesToGrilles(windowgroup, attributes, null, true, true, ref addDetailedResultInfo, ref hasError, results, true, null, resetAnsweredBy, AnsweredBy.GlobalChanges);
+                    BusinessLogicGlobalChanges.ApplyGlobalChangesToWindowQuestions(windowgroup, attributes, null, true, true, true, ref addDetailedResultInfo, ref hasError, results, true, grilleQGrplevel, dimensionGrplevel, null, resetAnsweredBy, ref affectedWindowGroups, AnsweredBy.GlobalChanges);
                 }
 
                 CustomDimensionRequiredAnswersParameters oParms = new CustomDimensionRequiredAnswersParameters
@@ -269,15 +269,15 @@ namespace WeltaRia
                 //so run these as well if the manufacturer selected is defined in one of the attributes sent in
                 if (grilleQGrplevel < dimensionGrplevel)
                 {
-                    BusinessLogicGlobalChanges.ApplyGlobalChangesToWindowQuestions(windowgroup, attributes, null, true, true, true, ref addDetailedResultInfo, ref hasError, results, true, dimensionGrplevel, int.MaxValue, null, resetAnsweredBy, ref affectedWindowGroups, AnsweredBy.GlobalChange);
+                    BusinessLogicGlobalChanges.ApplyGlobalChangesToWindowQuestions(windowgroup, attributes, null, true, true, true, ref addDetailedResultInfo, ref hasError, results, true, dimensionGrplevel, int.MaxValue, null, resetAnsweredBy, ref affectedWindowGroups, AnsweredBy.GlobalChanges);
                 }
                 else
                 {
-                    BusinessLogicGlobalChanges.ApplyGlobalChangesToWindowQuestions(windowgroup, attributes, null, true, true, true, ref addDetailedResultInfo, ref hasError, results, true, dimensionGrplevel, grilleQGrplevel, null, resetAnsweredBy, ref affectedWindowGroups, AnsweredBy.GlobalChange);
-                    BusinessLogicGlobalChanges.ApplyGlobalChangesToGrilles(windowgroup, attributes, null, true, true, ref addDetailedResultInfo, ref hasError, results, true, null, resetAnsweredBy, AnsweredBy.GlobalChange);
+                    BusinessLogicGlobalChanges.ApplyGlobalChangesToWindowQuestions(windowgroup, attributes, null, true, true, true, ref addDetailedResultInfo, ref hasError, results, true, dimensionGrplevel, grilleQGrplevel, null, resetAnsweredBy, ref affectedWindowGroups, AnsweredBy.GlobalChanges);
+                    BusinessLogicGlobalChanges.ApplyGlobalChangesToGrilles(windowgroup, attributes, null, true, true, ref addDetailedResultInfo, ref hasError, results, true, null, resetAnsweredBy, AnsweredBy.GlobalChanges);
                     if (grilleQGrplevel != int.MaxValue)
                     {
-                        BusinessLogicGlobalChanges.ApplyGlobalChangesToWindowQuestions(windowgroup, attributes, null, true, true, true, ref addDetailedResultInfo, ref hasError, results, true, grilleQGrplevel, int.MaxValue, null, resetAnsweredBy, ref affectedWindowGroups, AnsweredBy.GlobalChange);
+                        BusinessLogicGlobalChanges.ApplyGlobalChangesToWindowQuestions(windowgroup, attributes, null, true, true, true, ref addDetailedResultInfo, ref hasError, results, true, grilleQGrplevel, int.MaxValue, null, resetAnsweredBy, ref affectedWindowGroups, AnsweredBy.GlobalChanges);
                     }
                 }
 
@@ -286,7 +286,7 @@ namespace WeltaRia
                 AnswerUnansweredGrilles(windowgroup, w);
 
                 //Apply global changes to Wrapping Units.
-                BusinessLogicGlobalChanges.ApplyGlobalChangesToWrappingQuestions(windowgroup, attributes, null, true, true, true, ref addDetailedResultInfo, ref hasError, results, true, null, resetAnsweredBy, ref affectedWindowGroups, AnsweredBy.GlobalChange);
+                BusinessLogicGlobalChanges.ApplyGlobalChangesToWrappingQuestions(windowgroup, attributes, null, true, true, true, ref addDetailedResultInfo, ref hasError, results, true, null, resetAnsweredBy, ref affectedWindowGroups, AnsweredBy.GlobalChanges);
 
                 //Auto-Answer any wrapping questions that are still unanswered.
                 AnswerUnansweredWrappingQuestions(windowgroup);

@@ -424,7 +424,7 @@ namespace WeltaRia
 				oLIM.LoadSerialization(oLIMSerialization);
 
 				// Convert it	
-				AWindowGroup oWG = ConvertExistingLIMToWG(oLIM, false, TQWinAssessmentTypes.NotSpecified, true);
+				AWindowGroup oWG = ConvertExistingLIMToWG(oLIM, false, TQWinAssessmentTypes.None, true);
 
 				// now get the xml ....
 				sWindowGroupReportingXML = oWG.CustomReportingXML();

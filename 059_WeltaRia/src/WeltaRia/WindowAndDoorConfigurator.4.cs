@@ -375,7 +375,7 @@ namespace WeltaRia
             m_lsBrandIDsUsed.Add(m_iCurrentBrandID);
             ConfiguratorLineItemMasterParams oParams = new ConfiguratorLineItemMasterParams() { LineItemMaster = oLIM };
             NewLineItemMasterSingle(oParams);
-            bool returnValue = this.m_iReturnCode == ConfiguratorReturnCode.NoError;
+            bool returnValue = this.m_iReturnCode == ConfiguratorReturnCode.Normal;
             HashCodes = new StockUnitHashCodeList(3);
             if (returnValue)
             {

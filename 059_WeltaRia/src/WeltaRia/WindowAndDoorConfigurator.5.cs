@@ -100,7 +100,7 @@ namespace WeltaRia
         public virtual bool GenerateBOMForUnitConfig(ref clsLineItemMaster lom)
         {
             WeltaRia.BusinessLogic.Convertor cnvrtr = GetConvertor();
-            AWindowGroup wrkwi = ConvertExistingLIMToWG(lom, false, TQWinAssessmentTypes.Unknown, true);
+            AWindowGroup wrkwi = ConvertExistingLIMToWG(lom, false, TQWinAssessmentTypes.None, true);
             cnvrtr.GenerateBOMXml(wrkwi);
             lom = ConvertWGToLIMForNewLine(lom, wrkwi, ConfigurationStatus.NoConfiguration, false, false);
             return true;
@@ -122,7 +122,7 @@ namespace WeltaRia
                 preText += lom.BuildLineItemNumberAndIDsDebugString();
             }
 
-            AWindowGroup wrkwi = ConvertExistingLIMToWG(lom, false, TQWinAssessmentTypes.Unknown, true);
+            AWindowGroup wrkwi = ConvertExistingLIMToWG(lom, false, TQWinAssessmentTypes.None, true);
 
             if (CallerVerboseDebugLog != null)
             {
@@ -223,7 +223,7 @@ namespace WeltaRia
                     WeltaRia.BusinessLogic.Convertor oConvertor = GetConvertor();
 
                     IAppDataAccess oLoadAssessmentDataAccess = oDA;
-                    TQWinAssessmentTypes loadAssessmentConfiguration = TQWinAssessmentTypes.Unknown;
+                    TQWinAssessmentTypes loadAssessmentConfiguration = TQWinAssessmentTypes.None;
 
                     if (bAssessmentBrand)
                     {
@@ -328,7 +328,7 @@ namespace WeltaRia
 
             WeltaRia.BusinessLogic.Convertor cnvrtr = GetConvertor();
 
-            AWindowGroup wg = ConvertExistingLIMToWG(lom, false, TQWinAssessmentTypes.Unknown, true);
+            AWindowGroup wg = ConvertExistingLIMToWG(lom, false, TQWinAssessmentTypes.None, true);
             oMullWinList = wg.mullWindowGroups;
             foreach (AMullWindowGroup oMullWin in oMullWinList)
             {
@@ -424,7 +424,7 @@ namespace WeltaRia
 
                 GetConvertor();
 
-                AWindowGroup oGrp = ConvertExistingLIMToWG(lom, false, TQWinAssessmentTypes.Unknown, true);
+                AWindowGroup oGrp = ConvertExistingLIMToWG(lom, false, TQWinAssessmentTypes.None, true);
 
                 foreach (NameGuidValue value in ahAnswers)
                 {
@@ -465,7 +465,7 @@ namespace WeltaRia
         /* Need to get containers based on the draw section */
         public ArrayList GetPrimeContainers(ZALDETIA.CommonLibrary.Quotation.clsLineItemMaster lom, int DrawSection)
         {
-            AWindowGroup wg = ConvertExistingLIMToWG(lom, false, TQWinAssessmentTypes.Unknown, true);
+            AWindowGroup wg = ConvertExistingLIMToWG(lom, false, TQWinAssessmentTypes.None, true);
             return GetPrimeContainers(wg, DrawSection);
         }
         /// <summary>
@@ -510,7 +510,7 @@ namespace WeltaRia
         public ArrayList GetPrimeContainers(clsLineItemMaster lom)
         {
             ArrayList holder = new ArrayList();
-            AWindowGroup oWG = ConvertExistingLIMToWG(lom, false, TQWinAssessmentTypes.Unknown, true);
+            AWindowGroup oWG = ConvertExistingLIMToWG(lom, false, TQWinAssessmentTypes.None, true);
             holder.Add(oWG.GetPrimeContainers(false));
             foreach (AMullWindowGroup mwg in oWG.GetMullWindowGroups(true))
             {
@@ -758,7 +758,7 @@ namespace WeltaRia
             {
                 switch (eLocalDataAccessType)
                 {
-                    case LocalDataAccessTypes.LocalDatabase:
+                    case LocalDataAccessTypes.SQLite:
                         string localDbLocation;
                         FilePaths.GetMainPKDatabaseFile(out databaseType, out localDbLocation);
                         if (!databaseType.HasValue)
@@ -767,7 +767,7 @@ namespace WeltaRia
                         }
                         mainBrand.LocalDatabaseLocation = localDbLocation;
                         break;
-                    case LocalDataAccessTypes.LocalAssembly:
+                    case LocalDataAccessTypes.CodeBase:
                         throw new System.NotSupportedException(Strings.TheCodeBaseDataAccessTypeIsNoLongerSupported);
                     default:
                         throw new Exception(Strings.UnknownLocalDatabaseType);

@@ -549,7 +549,7 @@ namespace WeltaRia
 
             IAppDataAccess oDataAccess;
 
-            if (desiredMode == DataAccessModes.RemoteDbOnly)
+            if (desiredMode == DataAccessModes.Remote)
             {
                 RemoteDataAccess oDataAccessSql = new RemoteDataAccess();
 
@@ -607,7 +607,7 @@ namespace WeltaRia
 
                 LocalDataAccess oDataAccessAccess;
 
-                if (desiredMode == DataAccessModes.LocalDbOnly)
+                if (desiredMode == DataAccessModes.Local)
                 {
                     oDataAccessAccess = new LocalDataAccess();
                 }
@@ -707,9 +707,9 @@ namespace WeltaRia
         {
             // Only local-only mode uses the local CenterPoint database; remote and mixed modes use
             // the configured connection string.
-            var useConfiguredCenterPoint = desiredMode != DataAccessModes.LocalDbOnly;
+            var useConfiguredCenterPoint = desiredMode != DataAccessModes.Local;
 
-            bool wantsRemoteDB = desiredMode == DataAccessModes.RemoteDbOnly;
+            bool wantsRemoteDB = desiredMode == DataAccessModes.Remote;
             string sCenterPointConnectionString = useConfiguredCenterPoint ? appConfig.CenterpointConnectionString : FilePaths.LocalCenterPointDatabase;
 
             WeltaRia.Data.BrandDataAccessInitialization brandSetup = new WeltaRia.Data.BrandDataAccessInitialization();

@@ -127,7 +127,7 @@ namespace WeltaRia
                 LoadAssessmentConfiguration = LoadAssessmentConfiguration,
                 DataAccess = dataAccessToUse,
                 ScreensRequired = bScreensRequired,
-                Context = newLineFromCopy ? WindowGroupContexts.CopyLine : WindowGroupContexts.EditLine,
+                Context = newLineFromCopy ? WindowGroupContexts.NewFromCopy : WindowGroupContexts.Edit,
                 ParentConfiguratorType = ParentConfiguratorType,
                 UpdateTheWorld = updateTheWorld,
                 ResetIDs = newLineFromCopy
@@ -380,7 +380,7 @@ namespace WeltaRia
                 AWindowGroup windowgroup = (AWindowGroup)this.GetWindowGroup();
                 windowgroup.ScreensRequired = bScreensRequired;
                 windowgroup.LineItemMasterID = lom.LineItemMasterID;
-                windowgroup.Context = WindowGroupContexts.NewLine;
+                windowgroup.Context = WindowGroupContexts.New;
                 windowgroup.BaseNumber = lom.Number;
 
                 // The incoming line was only needed for its ID and number, which are now copied
@@ -479,7 +479,7 @@ namespace WeltaRia
 
                 switch (oQuickCode.QuickCodeType)
                 {
-                    case QuickCodeTypes.WS:
+                    case QuickCodeTypes.WindowsetXML:
                         int iWindowSetID = oQuickCode.WSID;
                         String sWindowsetXML = this.oDA.GetQuickCodeXML(oQuickCode);
                         // An empty window-set XML for the quick code counts as an error, the same
@@ -527,7 +527,7 @@ namespace WeltaRia
 
                             break;
                         }
-                    case QuickCodeTypes.WIDTH:
+                    case QuickCodeTypes.Normal:
                         {
                             AWindowset oWS = (AWindowset)this.oDA.GetWindowSet(oQuickCode.WSID, false);
                             if (oWS != null)

@@ -113,11 +113,11 @@ namespace WeltaRia
 
                 if (RunAssessmentConfigurator(NewWindowGroup, AssessmentWS, ref limObjParam, false, Guid.Empty, string.Empty, ZALDETIA.CommonLibrary.AssessmentTQSpecialColumnType.None, ConfiguredWindowGroup, oParams.InAssessmentMode))
                 {
-                    m_iReturnCode = ConfiguratorReturnCode.Success;
+                    m_iReturnCode = ConfiguratorReturnCode.Normal;
                 }
                 else
                 {
-                    m_iReturnCode = ConfiguratorReturnCode.Canceled; //cancelled
+                    m_iReturnCode = ConfiguratorReturnCode.Cancel; //cancelled
                 }
             }
             else if (UseUXConfigurator() || UseStepConfigurator())
@@ -133,7 +133,7 @@ namespace WeltaRia
 
                 // The combined flow gives back a separate line object. It replaces the caller's
                 // line only on success, so a cancel leaves the original in place.
-                if (m_iReturnCode == ConfiguratorReturnCode.Success)
+                if (m_iReturnCode == ConfiguratorReturnCode.Normal)
                 {
                     limObjParam = oConfiguredLIM;
                 }
@@ -150,7 +150,7 @@ namespace WeltaRia
             oParams.UpdatedPreferences = oDA.GetPreferences(m_lsBrandIDsUsed);
             oParams.LineItemMaster = limObjParam;
 
-            return m_iReturnCode == ConfiguratorReturnCode.Success;
+            return m_iReturnCode == ConfiguratorReturnCode.Normal;
         }
 
         /// <summary>
@@ -316,14 +316,14 @@ namespace WeltaRia
                     }
                     oWG.DrawMe();
                     TempStainedGlassStatus = ((AStainedGlass)(SGConfigurator.StainedGlassObj)).Status;
-                    eResult = WeltaRia.DEC.DecDialogResults.Accepted;
+                    eResult = WeltaRia.DEC.DecDialogResults.Accept;
                 }
             }
         }
 
         /// <summary>
         /// Classic flow for one new line: tree selection, then the DEC dialog, then conversion back
-        /// to a line. It returns Cancelled, Accepted, SwitchConfigurator or a multi-line result
+        /// to a line. It returns Cancel, Accept, SwitchConfigurator or a multi-line result
         /// taken from the DEC. It also sets m_iReturnCode.
         /// </summary>
         private WeltaRia.DEC.DecDialogResults CreateNewLIM(ref ZALDETIA.CommonLibrary.Quotation.clsLineItemMaster lom, bool AllowAcceptNew)
@@ -342,7 +342,7 @@ namespace WeltaRia
 
             Cursor.Current = Cursors.WaitCursor;
             ZALDETIA.CommonLibrary.ConfigurationStatus TempStainedGlassStatus = ZALDETIA.CommonLibrary.ConfigurationStatus.CompletedNormally;
-            var eResult = WeltaRia.DEC.DecDialogResults.Cancelled;
+            var eResult = WeltaRia.DEC.DecDialogResults.Cancel;
 
             Boolean bCustomProcessIfEmptyAndPromptSkipped = false;
             AWindowGroup oWG = GetNewWindowGroup(lom);
@@ -382,7 +382,7 @@ namespace WeltaRia
                 // line has none.
                 if (((bTreeResult.HasValue && bTreeResult.Value) == false) && bSwitchConfigurator)
                 {
-                    m_iReturnCode = WeltaRia.ConfiguratorReturnCode.SwitchConfigurator;
+                    m_iReturnCode = WeltaRia.ConfiguratorReturnCode.SwitchConfigurators;
                     m_sReturnCodeSupplement = sQuickCode;
                     if (lom.LineItems.Count == 0)
                     {
@@ -420,7 +420,7 @@ namespace WeltaRia
                                     m_iPrevTreeID = oWG.WindowSets[0].TreeID;
                                 }
                                 break;
-                            case TreeNodeDataTypes.window:
+                            case TreeNodeDataTypes.WindowSet:
                                 if (((ArrayList)oWG.WindowSets).Count > 0)
                                 {
                                     m_iPrevTreeID = oWG.WindowSets[0].WSID;
@@ -459,12 +459,12 @@ namespace WeltaRia
                     }
                     else
                     {
-                        eResult = WeltaRia.DEC.DecDialogResults.Accepted;
+                        eResult = WeltaRia.DEC.DecDialogResults.Accept;
                     }
 
                     if (eResult == WeltaRia.DEC.DecDialogResults.SwitchConfigurator)
                     {
-                        m_iReturnCode = WeltaRia.ConfiguratorReturnCode.SwitchConfigurator;
+                        m_iReturnCode = WeltaRia.ConfiguratorReturnCode.SwitchConfigurators;
                         // decInterface is not null here, because a SwitchConfigurator result is
                         // only produced when the DEC ran.
                         m_sReturnCodeSupplement = decInterface.QuickCodeForSwitch;
@@ -489,7 +489,7 @@ namespace WeltaRia
             }
 
 
-            if (eResult != WeltaRia.DEC.DecDialogResults.Cancelled)
+            if (eResult != WeltaRia.DEC.DecDialogResults.Cancel)
             {
                 // Every mull group is marked as a user-selected custom process. If none exists,
                 // one is created with empty common, wrapping and question-group parts.
@@ -518,13 +518,13 @@ namespace WeltaRia
                 lom = ConvertWGToLIMForNewLine(lom, oWG, TempStainedGlassStatus, true, true);
                 Cursor.Current = Cursors.Default;
 
-                m_iReturnCode = WeltaRia.ConfiguratorReturnCode.Success;
+                m_iReturnCode = WeltaRia.ConfiguratorReturnCode.Normal;
                 lom.GrillePrefsUsed = iGrillePrefsUsed;
                 lom.WindowPrefsUsed = iWindowSetPrefsUsed;
             }
             else
             {
-                m_iReturnCode = WeltaRia.ConfiguratorReturnCode.Canceled; //cancelled
+                m_iReturnCode = WeltaRia.ConfiguratorReturnCode.Cancel; //cancelled
             }
 
 			// Timing is skipped when the DEC was never shown, because the start and end times
@@ -541,7 +541,7 @@ namespace WeltaRia
 
 		/// <summary>
 		/// Adds one or more lines. In the classic flow it keeps reopening the configurator while
-		/// the DEC returns MultiLineNew or MultiLineEdit, and collects every line that was not
+		/// the DEC returns AcceptNew or AcceptCopy, and collects every line that was not
 		/// cancelled.
 		/// </summary>
 		public virtual bool NewLineItemMasterMulti(ConfiguratorLineItemMasterParams oParams)
@@ -584,11 +584,11 @@ namespace WeltaRia
                 decStart = DateTime.Now;
                 var oResults = CreateNewLIM(ref oWorkingLIM, AllowMultiSelect);
                 decEnd = DateTime.Now;
-                if (oResults != WeltaRia.DEC.DecDialogResults.Cancelled)
+                if (oResults != WeltaRia.DEC.DecDialogResults.Cancel)
                 {
                     alLineItemMasters.Add(oWorkingLIM);
                 }
-                while (oResults == WeltaRia.DEC.DecDialogResults.MultiLineNew || oResults == WeltaRia.DEC.DecDialogResults.MultiLineEdit)
+                while (oResults == WeltaRia.DEC.DecDialogResults.AcceptNew || oResults == WeltaRia.DEC.DecDialogResults.AcceptCopy)
                 {
                     // Example: with a working line number of 10 and a seed of 10, the next line is
                     // number 20. It is always offset from the line that was just processed.
@@ -599,10 +599,10 @@ namespace WeltaRia
                         // minor number used so far.
                         m_iNextMinorLineNumber = oWorkingLIM.GreatestMinorNumber + 1;
                     }
-                    if (oResults == WeltaRia.DEC.DecDialogResults.MultiLineEdit)
+                    if (oResults == WeltaRia.DEC.DecDialogResults.AcceptCopy)
                     {
                         System.Windows.Forms.Cursor.Current = Cursors.WaitCursor;
-                        // MultiLineEdit starts the next line as a copy of the current one and
+                        // AcceptCopy starts the next line as a copy of the current one and
                         // opens the edit dialog on it.
                         var oCloneLIM = oWorkingLIM.SmartClone(iNextNumber);
                         var wgTemp = ConvertExistingLIMToWG(oCloneLIM, true, TQWinAssessmentTypes.Standard, false);
@@ -616,8 +616,8 @@ namespace WeltaRia
                         decEnd = DateTime.Now;
                         switch (oResults)
                         {
-                            case WeltaRia.DEC.DecDialogResults.Cancelled:
-                                // continue re-checks the loop condition with Cancelled, which ends
+                            case WeltaRia.DEC.DecDialogResults.Cancel:
+                                // continue re-checks the loop condition with Cancel, which ends
                                 // the loop. The cancelled copy is then not added.
                                 continue;
                             case WeltaRia.DEC.DecDialogResults.SwitchConfigurator:
@@ -658,18 +658,18 @@ namespace WeltaRia
                         decStart = DateTime.Now;
                         oResults = CreateNewLIM(ref oWorkingLIM, AllowMultiSelect);
                         decEnd = DateTime.Now;
-                        if (oResults != WeltaRia.DEC.DecDialogResults.Cancelled)
+                        if (oResults != WeltaRia.DEC.DecDialogResults.Cancel)
                         {
                             alLineItemMasters.Add(oWorkingLIM);
                             oParams.LineItemMaster = oWorkingLIM;
                         }
                     }
                 }
-                // The DEC may leave the return code at Canceled after the final dialog. If any
+                // The DEC may leave the return code at Cancel after the final dialog. If any
                 // line was collected, the whole call still counts as success.
-                if ((ReturnCode == WeltaRia.ConfiguratorReturnCode.Canceled) & (alLineItemMasters.Count > 0))
+                if ((ReturnCode == WeltaRia.ConfiguratorReturnCode.Cancel) & (alLineItemMasters.Count > 0))
                 {
-                    m_iReturnCode = WeltaRia.ConfiguratorReturnCode.Success;
+                    m_iReturnCode = WeltaRia.ConfiguratorReturnCode.Normal;
                 }
             }
 
@@ -678,7 +678,7 @@ namespace WeltaRia
 
             oParams.UpdatedPreferences = oDA.GetPreferences(m_lsBrandIDsUsed);
 
-            return this.ReturnCode == WeltaRia.ConfiguratorReturnCode.Success;
+            return this.ReturnCode == WeltaRia.ConfiguratorReturnCode.Normal;
         }
         
 		#endregion

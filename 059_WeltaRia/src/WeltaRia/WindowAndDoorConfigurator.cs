@@ -176,7 +176,7 @@ namespace WeltaRia
         {
             Convertor converter = this.GetConvertor();
             
-            AWindowGroup wg = this.ConvertExistingLIMToWG(lom, false, TQWinAssessmentTypes.Nothing, true);
+            AWindowGroup wg = this.ConvertExistingLIMToWG(lom, false, TQWinAssessmentTypes.None, true);
             return converter.GenerateBOMXml(wg);
         }
        

@@ -13,22 +13,10 @@ namespace WeltaRia.DEC
         AcceptNew,
         AcceptCopy,
         SwitchConfigurator,
-        // Named by the graphic DEC screen (132's FormMain): its switch to the parts configurator is the switch the
-        // caller handles with QuickCodeForSwitch and TypeForSwitch.
-        CancelWindowSet = Cancel,
-        AcceptOpenNewUnit = AcceptNew,
-        AcceptOpenCopyUnit = AcceptCopy,
-        SwitchProductLineID = SwitchConfigurator,
         // Named by 059's window and door configurator (appended).
-        Accepted = Accept,
-        Cancelled = Cancel,
         FormAccepted = 6,
-        // The DEC screens' "accept and new" and "accept and copy" (the next line made new or from a copy), and their
-        // switch to another configurator by a quick code.
-        MultiLineEdit = AcceptCopy,
-        MultiLineNew = AcceptNew,
-        OK = 9,
-        QuickCodeQuote = SwitchConfigurator
+        // Named by the DEC screens (appended).
+        OK = 9
     }
 
     public interface IDecInterface

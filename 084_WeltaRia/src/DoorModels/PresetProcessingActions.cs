@@ -15,8 +15,8 @@ namespace WeltaRia.DoorModels
         HideOtherAnswers = 1 << 2,
         SetCurrentFreeTextOnly = 1 << 3,
         // Members the PK libraries name (appended).
-        AnswerQuestions = 4,
-        ChangeAllLockStates = 8,
+        AnswerQuestions = 512,
+        ChangeAllLockStates = 1024,
         ChangeVisibility = 16,
         FilterDimensions = 32,
         FindOnly = 64,

@@ -460,7 +460,7 @@ namespace WeltaRia.DoorModels
             while (baseUnit.ParentWindow != null) baseUnit = baseUnit.ParentWindow;
 
             // On nested units:
-            if (baseUnit.SubUnitType == SubUnitTypes.None) grilleUnits.Add(baseUnit);
+            if (baseUnit.SubUnitType == SubUnitTypes.NotSpecified) grilleUnits.Add(baseUnit);
 
             return grilleUnits;
         }

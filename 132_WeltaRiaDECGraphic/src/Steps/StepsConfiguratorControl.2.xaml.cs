@@ -881,7 +881,7 @@ namespace WeltaRia.DECGraphic.Steps
         #region Helper Functions
         private void SaveLayoutPreferencesToConfiguratorPreferencesObject()
         {
-            ParentWindow.ConfiguratorPreferences.DECLayout = ApplicationPrefs.DECFormLayouts.Steps;
+            ParentWindow.ConfiguratorPreferences.DECLayout = ApplicationPrefs.DECFormLayouts.StepConfigurator;
             ParentWindow.ConfiguratorPreferences.CombinedLeftSideWidth = colLeftSide.ActualWidth;
             ParentWindow.ConfiguratorPreferences.CombinedRightSideWidth = colRightSide.ActualWidth;
         }

@@ -87,9 +87,9 @@ namespace WeltaRia.DECGraphic.Steps
 			ConfiguratorPreferences = new ApplicationPrefs(path);
 			ConfiguratorPreferences.Load();
 
-			// The saved size and state apply only to the Steps layout; any other layout always
+			// The saved size and state apply only to the StepConfigurator layout; any other layout always
 			// opens maximized.
-			if (ConfiguratorPreferences.DECLayout != ApplicationPrefs.DECFormLayouts.Steps)
+			if (ConfiguratorPreferences.DECLayout != ApplicationPrefs.DECFormLayouts.StepConfigurator)
 			{
 				this.WindowState = WindowState.Maximized;
 			}

@@ -187,7 +187,7 @@ namespace WeltaRia.DEC
 
         private void btnAccept_Click(object sender, EventArgs e)
         {
-            this.m_eDecResult = sender == this.btnAcceptNew ? DecDialogResults.AcceptOpenNewUnit : DecDialogResults.Accept;
+            this.m_eDecResult = sender == this.btnAcceptNew ? DecDialogResults.AcceptNew : DecDialogResults.Accept;
             this.DialogResult = DialogResult.OK;
         }
 
@@ -200,7 +200,7 @@ namespace WeltaRia.DEC
             AWindowset oWindowSet = this.m_gCurrentID == Guid.Empty ? null : this.m_oWG.WindowSets[this.m_gCurrentID];
             if (oWindowSet != null)
             {
-                this.m_eDecResult = DecDialogResults.SwitchProductLineID;
+                this.m_eDecResult = DecDialogResults.SwitchConfigurator;
                 this.m_sQuickCodeForSwitch = "TREEID" + oWindowSet.TreeID.ToString() + "|WSID" + oWindowSet.WSID.ToString();
                 this.m_TypeForSwitch = ConfiguratorTypes.PartsConfigurator;
                 this.DialogResult = DialogResult.Cancel;

@@ -43,9 +43,9 @@ namespace WeltaRia.DEC
 	  // The tags tie each radio button to its accept action. Both the preselection below and the
 	  // DECAcceptAction getter cast every control in grpDefaultAcceptAction to RadioButton and
 	  // unbox its Tag, so any other control or untagged button there throws.
-	  this.radAcceptAndClose.Tag = ApplicationPrefs.DECAcceptActions.AcceptAndClose;
-	  this.radAcceptAndNew.Tag = ApplicationPrefs.DECAcceptActions.AcceptAndNew;
-	  this.radAcceptAndCopy.Tag = ApplicationPrefs.DECAcceptActions.AcceptAndCopy;
+	  this.radAcceptAndClose.Tag = ApplicationPrefs.DECAcceptActions.AcceptClose;
+	  this.radAcceptAndNew.Tag = ApplicationPrefs.DECAcceptActions.AcceptNew;
+	  this.radAcceptAndCopy.Tag = ApplicationPrefs.DECAcceptActions.AcceptCopy;
 	  
 	  m_bDisplayDECAcceptAction = DisplayDECAcceptAction;
 	  // Each hidden panel's height is subtracted so the dialog shrinks to the panels still shown.

@@ -352,7 +352,7 @@ namespace WeltaRia.DEC {
         /// the node goes, adds it to a map and sets its icon.
         /// </summary>
         private TreeNode CreateNode(WGTreeNodeType Type, Guid ID, AWindowset WS, int Counter) {
-            return this.CreateNode(Type, ID, WS, Counter, SubUnitTypes.None, null);
+            return this.CreateNode(Type, ID, WS, Counter, SubUnitTypes.NotSpecified, null);
         }
         private TreeNode CreateNode(WGTreeNodeType Type, Guid ID, AWindowset WS, int Counter, SubUnitTypes SUType, AWindow window) {
             string Label;

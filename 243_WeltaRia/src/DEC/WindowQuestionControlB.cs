@@ -1594,7 +1594,7 @@ namespace WeltaRia.DEC
         {
             // Mirror is offered only for plain windows in a windowset more than one wide, outside
             // graphic mode, when mirroring is not forced.
-            if (!oW.AllwaysMirror && oW.SubUnitType == SubUnitTypes.Window && !oWG.ParadigmPlusAppConfig.UseGraphicDec && oWS.NumberWide > 1)
+            if (!oW.AllwaysMirror && oW.SubUnitType == SubUnitTypes.NotSpecified && !oWG.ParadigmPlusAppConfig.UseGraphicDec && oWS.NumberWide > 1)
             {
                 string sf = (fMirrorHold) ? "Yes" : "No";
                 PropCategoryItem m_oPCIAdditional = new PropCategoryItem(WeltaRia.DEC.DECResources.Strings.Additional);

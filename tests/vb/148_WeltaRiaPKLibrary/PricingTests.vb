@@ -64,7 +64,7 @@ Public Class PricingTests
     ' A unit of that frame size (a configured window stands on its own: no sub-unit) in a common of its own.
     Private Shared Function NewUnit(common As VSACommon, width As Single, height As Single) As Window
         Dim unit As New Window()
-        unit.SubUnitType = SubUnitTypes.None
+        unit.SubUnitType = SubUnitTypes.NotSpecified
         unit.Dimensions.Add(New Dimension("Width", MeasurementTypes.Width, QuestionTypes.FreeNumeric) With {.Value = width})
         unit.Dimensions.Add(New Dimension("Height", MeasurementTypes.Height, QuestionTypes.FreeNumeric) With {.Value = height})
         Dim ws As New Windowset()

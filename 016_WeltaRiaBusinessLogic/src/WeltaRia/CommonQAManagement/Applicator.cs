@@ -702,7 +702,7 @@ namespace WeltaRia.CommonQAManagement
                         // The windowset is only updated for top-level units that have a parent
                         // windowset. Group calls pass null here, so they never resize the
                         // windowset.
-                        if (ParentWS != null && oW.SubUnitType == SubUnitTypes.None)
+                        if (ParentWS != null && oW.SubUnitType == SubUnitTypes.NotSpecified)
                         {
                             if (oDim.MeasurementKind == MeasurementTypes.Width ||
                                 oDim.MeasurementKind == MeasurementTypes.Both)

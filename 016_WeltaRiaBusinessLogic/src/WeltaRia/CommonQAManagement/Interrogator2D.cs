@@ -287,7 +287,7 @@ namespace WeltaRia.CommonQAManagement
 
 			if (ShowQuestionsEvenIfNotCommon)
 				if (dVal == CommonLogicValues.ClearSometimesVisible || dVal == CommonLogicValues.ExistenceOnly)
-					dVal = CommonLogicValues.AlwaysVisible;
+					dVal = CommonLogicValues.AlwaysDisplay;
 
 			// The key ignores visibility so a hidden and a visible copy of the same question map
 			// to one common entry; two questions merge only when backend name, common descriptor
@@ -327,8 +327,8 @@ namespace WeltaRia.CommonQAManagement
 
 			switch( dVal )
 			{
-				//*** Logic: NeverVisible ***
-				case CommonLogicValues.NeverVisible:
+				//*** Logic: NeverDisplay ***
+				case CommonLogicValues.NeverDisplay:
 					return;
 
 					// *** Logic: ClearSometimesVisible ***
@@ -345,8 +345,8 @@ namespace WeltaRia.CommonQAManagement
                     }
                     break;
 
-				// *** Logic: AlwaysVisible ***
-                case CommonLogicValues.AlwaysVisible:
+				// *** Logic: AlwaysDisplay ***
+                case CommonLogicValues.AlwaysDisplay:
                     if (dimWindow.Visible)
                     {
                         if (DimCommon.Visible)
@@ -421,9 +421,9 @@ namespace WeltaRia.CommonQAManagement
 			Dimension cDim = (Dimension) dimWindow.Clone();
 			this.FilterNonVisibleAnswers(cDim);
 			// set CommonLock
-			if (cDim.CommonLocked == CommonLock.AlwaysLocked)
+			if (cDim.CommonLocked == CommonLock.Locked)
                 cDim.Locked = true;
-			else if (cDim.CommonLocked == CommonLock.AlwaysUnLocked)
+			else if (cDim.CommonLocked == CommonLock.Unlocked)
                 cDim.Locked = false;
 			return cDim;
 		}
@@ -471,19 +471,19 @@ namespace WeltaRia.CommonQAManagement
             }
 
 			// set CommonLock
-			// logic:	if either dimension is set to AlwaysLocked, set common to always locked
+			// logic:	if either dimension is set to Locked, set common to always locked
 			//			else if either dimension is set to AlwaysUnlocked, set to AlwaysUnlocked
 			//			else if both dimension are set to UseLockingProperty,
 			//						set common to UserLockingProperty and the common Locked value to an or-combination
 
-			if (dimCommon.CommonLocked == CommonLock.AlwaysLocked || dimWindow.CommonLocked == CommonLock.AlwaysLocked )
+			if (dimCommon.CommonLocked == CommonLock.Locked || dimWindow.CommonLocked == CommonLock.Locked )
 			{
-				dimCommon.CommonLocked = CommonLock.AlwaysLocked; 
+				dimCommon.CommonLocked = CommonLock.Locked; 
 				dimCommon.Locked = true;
 			}
-			else if (dimCommon.CommonLocked == CommonLock.AlwaysUnLocked || dimWindow.CommonLocked== CommonLock.AlwaysUnLocked)
+			else if (dimCommon.CommonLocked == CommonLock.Unlocked || dimWindow.CommonLocked== CommonLock.Unlocked)
 			{
-				dimCommon.CommonLocked = CommonLock.AlwaysUnLocked;
+				dimCommon.CommonLocked = CommonLock.Unlocked;
 				dimCommon.Locked = false;
 			}
 			else if (dimCommon.CommonLocked == CommonLock.UseLockingProperty && dimWindow.CommonLocked == CommonLock.UseLockingProperty)

@@ -1007,7 +1007,7 @@ namespace WeltaRia.CommonQAManagement
         if(CommonLogicValue == CommonLogicValues.CommonIfPossible||
           CommonLogicValue == CommonLogicValues.SometimesVisible)
         {
-          CommonLogicValue = CommonLogicValues.AlwaysVisible;
+          CommonLogicValue = CommonLogicValues.AlwaysDisplay;
         }
       }
 
@@ -1091,7 +1091,7 @@ namespace WeltaRia.CommonQAManagement
               }
             }
             break;
-          case CommonLogicValues.AlwaysVisible:
+          case CommonLogicValues.AlwaysDisplay:
             //Step 5.2-A: In this logic, any question that is visible, then automatically 
             //            makes it visible in the logic group.  Visibility in all windows
             //            isn't required, only at least in one window.
@@ -1203,7 +1203,7 @@ namespace WeltaRia.CommonQAManagement
         if(CommonLogicValue == CommonLogicValues.CommonIfPossible||
           CommonLogicValue == CommonLogicValues.SometimesVisible)
         {
-          CommonLogicValue = CommonLogicValues.AlwaysVisible;
+          CommonLogicValue = CommonLogicValues.AlwaysDisplay;
         }
       }
 
@@ -1279,7 +1279,7 @@ namespace WeltaRia.CommonQAManagement
               }
             }
             break;
-          case CommonLogicValues.AlwaysVisible:
+          case CommonLogicValues.AlwaysDisplay:
             //Step 5.2-A: In this logic, any question that is visible, then automatically 
             //            makes it visible in the logic group.  Visibility in all windows
             //            isn't required, only at least in one window.

@@ -81,7 +81,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
             SourceRule.Shape = WindowTypes.NotSet;
             SourceRule.BaseProductType = ProductTypes.NotSpecified;
             SourceRule.ProductConfiguration = ProductConfigurations.None;
-            SourceRule.SubUnitType = SubUnitTypes.None;
+            SourceRule.SubUnitType = SubUnitTypes.NotSpecified;
             SourceRule.SubUnitName = null;
             SourceRule.CustomConditionFunctionID = 0;
             SourceRule.CustomConditionFunction = null;
@@ -269,7 +269,7 @@ namespace WeltaRiaEditor.RuleBuilder.UI.TargetActionConditionRuleControls.Condit
                                         sFieldType = "Product Configuration Template";
                                         break;
                                     case TemplateTypes.SubUnitType:
-                                        if (oRuleToUse.SubUnitType != SubUnitTypes.None)
+                                        if (oRuleToUse.SubUnitType != SubUnitTypes.NotSpecified)
                                         {
                                             oRuleToUse = SetupNewRuleToUse();
                                             bPreserveMultiQuestionRules = false;
