@@ -603,17 +603,17 @@ namespace WeltaRia.Data
 										// value; choice dimensions take the answer object. Any
 										// other type still gets AnsweredBy set, but no change is
 										// tracked and no count is added.
-										windowGroup.TrackDimensionChange(objLayoutQuestion, PreferredFloatValue, AnsweredBy.DefaultConfiguratorPreference);
+										windowGroup.TrackDimensionChange(objLayoutQuestion, PreferredFloatValue, AnsweredBy.Preferences);
 										WindowPrefsUsed++;
 										break;
 
 									case QuestionTypes.MultiChoiceText:
 									case QuestionTypes.OptionBox:
-										windowGroup.TrackDimensionChange(objLayoutQuestion, PreferredAnswer, AnsweredBy.DefaultConfiguratorPreference);
+										windowGroup.TrackDimensionChange(objLayoutQuestion, PreferredAnswer, AnsweredBy.Preferences);
 										WindowPrefsUsed++;
 										break;
 								} // end switch
-								objLayoutQuestion.AnsweredBy = AnsweredBy.DefaultConfiguratorPreference;
+								objLayoutQuestion.AnsweredBy = AnsweredBy.Preferences;
 							}
 						} // end if
 					} // end foreach
@@ -643,17 +643,17 @@ namespace WeltaRia.Data
 									{
 										case QuestionTypes.FreeNumeric:
 										case QuestionTypes.MultiChoiceNumeric:
-											objWindowSet.TrackDimensionChange(objLayoutQuestion, SetPreferredFloatValue, AnsweredBy.DefaultConfiguratorPreference);
+											objWindowSet.TrackDimensionChange(objLayoutQuestion, SetPreferredFloatValue, AnsweredBy.Preferences);
 											WindowPrefsUsed++;
 											break;
 
 										case QuestionTypes.MultiChoiceText:
 										case QuestionTypes.OptionBox:
-											objWindowSet.TrackDimensionChange(objLayoutQuestion, SetPreferredAnswer, AnsweredBy.DefaultConfiguratorPreference);
+											objWindowSet.TrackDimensionChange(objLayoutQuestion, SetPreferredAnswer, AnsweredBy.Preferences);
 											WindowPrefsUsed++;
 											break;
 									} // end switch
-									objLayoutQuestion.AnsweredBy = AnsweredBy.DefaultConfiguratorPreference;
+									objLayoutQuestion.AnsweredBy = AnsweredBy.Preferences;
 								}
 							} // end if
 						} // end foreach
@@ -739,22 +739,22 @@ namespace WeltaRia.Data
 										switch (objQuestion.QuestionType)
 										{
 											case QuestionTypes.FreeNumeric:
-												window.TrackQuestionChange(objQuestion, PreferredFloatValue, AnsweredBy.DefaultConfiguratorPreference);
+												window.TrackQuestionChange(objQuestion, PreferredFloatValue, AnsweredBy.Preferences);
 												WindowPrefsUsed++;
 												break;
 											case QuestionTypes.MultiChoiceNumeric:
 												// Numeric-list questions are given the string value,
 												// while FreeNumeric questions are given the float value.
-												window.TrackQuestionChange(objQuestion, PreferredStringValue, AnsweredBy.DefaultConfiguratorPreference);
+												window.TrackQuestionChange(objQuestion, PreferredStringValue, AnsweredBy.Preferences);
 												WindowPrefsUsed++;
 												break;
 											case QuestionTypes.MultiChoiceText:
 											case QuestionTypes.OptionBox:
-												window.TrackQuestionChange(objQuestion, PreferredAnswer, AnsweredBy.DefaultConfiguratorPreference);
+												window.TrackQuestionChange(objQuestion, PreferredAnswer, AnsweredBy.Preferences);
 												WindowPrefsUsed++;
 												break;
 										} // end switch
-										objQuestion.AnsweredBy = AnsweredBy.DefaultConfiguratorPreference;
+										objQuestion.AnsweredBy = AnsweredBy.Preferences;
 										break;
 									} // end if
 								} // end foreach
