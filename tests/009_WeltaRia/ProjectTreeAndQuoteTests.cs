@@ -292,6 +292,21 @@ namespace Suite.Tests
             }
         }
 
+        // Remove from tree (the project list's Delete, DeleteIsAvailableForQuote) asks for the rights named after the quote's
+        // status, "CanDeleteQuoteStatus" + status and "CannotDeleteQuoteStatus" + status: a certified quote's rights are named
+        // Certified (its status grants the removal, which CannotDeleteQuoteStatusCertified withdraws), an ordered quote's
+        // Ordered (a manufacturer may remove it with CanDeleteQuoteStatusOrdered), and a right under another name of the
+        // status (qsCertified) is not theirs.
+        [Theory]
+        [InlineData(QuoteStatus.Certified, false, "CannotDeleteQuoteStatusCertified", false)]
+        [InlineData(QuoteStatus.Certified, false, "CannotDeleteQuoteStatusqsCertified", true)]
+        [InlineData(QuoteStatus.Ordered, true, "CanDeleteQuoteStatusOrdered", true)]
+        public void RemoveFromTree_TakesTheRightsNamedAfterTheQuotesStatus(QuoteStatus status, bool manufacturer, string right, bool offered)
+        {
+            var user = new clsUser { Manufacturer = manufacturer, SecurityXML = "<Security><" + right + " value='true'/></Security>" };
+            Assert.Equal(offered, ProjectControlTreeShared.DeleteIsAvailableForQuote(status, user, false));
+        }
+
         // A new quote saved to the local database is listed under its project and, after a restart (a new application
         // object on the same folder), loads back with its names.
         [Fact]

@@ -303,7 +303,8 @@ namespace WeltaRia.PKLibrary
         }
 
         // The graphic DEC on the group the call's configurator makes: the product's window is a unit (its templates give it no
-        // sub-unit type), which the DEC's unit selection hands to its question list.
+        // sub-unit type), which the DEC's unit selection hands to its question list (which shows its frame sizes in the display
+        // units the configurator passes).
         [Fact]
         public void TheDecSelectsTheWindowOfAProductConfiguredThroughTheCall()
         {
@@ -314,7 +315,9 @@ namespace WeltaRia.PKLibrary
                 parameters.LineItemMaster.BrandID = 7;
                 Assert.True(configurator.NewLineItemMasterFromWindowSetID(parameters));
                 WeltaRia.AWindowGroup group = configurator.Windowgroup;
-                var dec = new DecGraphicConfiguration(group, false, null, null, false, false, null, default(SpecialOrderStatus), 0, false, 0, false, false,
+                var inches = new WeltaRia.BusinessLogic.NumericDisplayParameters(ZALDETIA.CommonLibrary.ManufacturerMeasurementTypes.Imperial,
+                    ZALDETIA.CommonLibrary.ManufacturerMeasurementTypes.Imperial, 0);
+                var dec = new DecGraphicConfiguration(group, false, inches, null, false, false, null, default(SpecialOrderStatus), 0, false, 0, false, false,
                     false, null, null, false, new ZALDETIA.CommonLibrary.PerformanceData.ConfigurationSessionPerformanceInfo());
 
                 using (FormMain form = new FormMain(dec, configurator.ConfigAppObject, null))

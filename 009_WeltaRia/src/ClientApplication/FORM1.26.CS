@@ -379,12 +379,12 @@ namespace WeltaRia.ClientApplication
 
             AppObject.InsertPerformanceRecordTimed(dtStart.AddMilliseconds(nTimeToRunChangeProcesses), DateTime.Now,
                 CommonLibrary.PerformanceData.TimedInfoOperation.CreateAlternateBeforeClone,
-                true, CommonLibrary.ConfiguratorTypes.None);
+                true, CommonLibrary.ConfiguratorTypes.NoConfigurator);
 
             AppObject.InsertPerformanceRecordTimed(dtStart, DateTime.Now,
-                CommonLibrary.PerformanceData.TimedInfoOperation.CreateAlternate, true, CommonLibrary.ConfiguratorTypes.None);
+                CommonLibrary.PerformanceData.TimedInfoOperation.CreateAlternate, true, CommonLibrary.ConfiguratorTypes.NoConfigurator);
 
-            AppObject.InsertPerformanceRecordOperationTotals(CommonLibrary.PerformanceData.OperationType.QuoteAlternateCreated, true, CommonLibrary.ConfiguratorTypes.None);
+            AppObject.InsertPerformanceRecordOperationTotals(CommonLibrary.PerformanceData.OperationType.QuoteAlternateCreated, true, CommonLibrary.ConfiguratorTypes.NoConfigurator);
 
             return true;
         }
