@@ -6,7 +6,7 @@ namespace ZALDETIA.CommonLibrary
 {
     /// <summary>
     /// An enum value as a list or combo box shows it: its text is the resource "EnumName_Member" of the given set
-    /// (ClientFilter_Active, GeneralYesNoChanges_No ...), or the member's own name where the set has none.
+    /// (ClientFilter_ShowActive, GeneralYesNoChanges_No ...), or the member's own name where the set has none.
     /// </summary>
     public class EnumUIWrapper<T> where T : struct
     {
