@@ -328,7 +328,7 @@ namespace DorroTo.LineItemControl
                         }
                         else
                         {
-                            ZALDETIABox.Show(LineItemControlResources.Strings.MarkupAmountMustBeBetween + sMarkupAbbrev + LineItemControlResources.Strings.DiscountAmountMustBeBetween + fMarginRangeMin.ToString() + " and $" + fMarginRangeMax.ToString() + ".", LineItemControlResources.Strings.DiscountRangeExceeded, MessageBoxButtons.OK);
+                            ZALDETIABox.Show(LineItemControlResources.Strings.The + sMarkupAbbrev + LineItemControlResources.Strings.DiscountAmountMustBeBetween + fMarginRangeMin.ToString() + " and $" + fMarginRangeMax.ToString() + ".", LineItemControlResources.Strings.DiscountRangeExceeded, MessageBoxButtons.OK);
                         }
                         bValid = false;
                     }
