@@ -1348,11 +1348,11 @@ namespace WeltaRia
                         // A quote that is neither ordered nor cancelled but is in the workflow
                         // queue (WorkflowQueueStatus > 0) is shown as ordered to users with the
                         // OrderStartWorkflow right.
-                        if (displayStatus != QuoteStatus.QuoteOrdered && displayStatus != QuoteStatus.Canceled)
+                        if (displayStatus != QuoteStatus.Ordered && displayStatus != QuoteStatus.Canceled)
                         {
                             if (quote.WorkflowQueueStatus > 0 && m_oAppObject.User.ValidateSecurity("OrderStartWorkflow"))
                             {
-                                displayStatus = QuoteStatus.QuoteOrdered;
+                                displayStatus = QuoteStatus.Ordered;
                             }
                         }
                         if (quote.CustomImage != null)
@@ -1830,7 +1830,7 @@ namespace WeltaRia
                                             break;
                                     }
                                     //You don't want to save over an order if it can never be changed.
-                                    if (((m_oAppObject.AppConfig.DisableResaveOrderedQuote && quote.QuoteStatus == QuoteStatus.QuoteOrdered) || (m_oAppObject.AppConfig.DisableReSaveOrderHeldQuote && quote.QuoteStatus == QuoteStatus.OrderHeld)) && !this.IsQuoteOpen(quote.QuoteID))
+                                    if (((m_oAppObject.AppConfig.DisableResaveOrderedQuote && quote.QuoteStatus == QuoteStatus.Ordered) || (m_oAppObject.AppConfig.DisableReSaveOrderHeldQuote && quote.QuoteStatus == QuoteStatus.OrderHeld)) && !this.IsQuoteOpen(quote.QuoteID))
                                     {
                                         UpdatePKMenuItem.Enabled = false;
                                     }
@@ -1862,17 +1862,17 @@ namespace WeltaRia
                                     {
                                         menuItemRemoveCertify.Visible = true;
                                     }
-                                    if (quote.QuoteFlag == QuoteFlags.None && (quote.QuoteStatus != QuoteStatus.PendingOrderUploadError && quote.QuoteStatus != QuoteStatus.QuoteOrdered))
+                                    if (quote.QuoteFlag == QuoteFlags.None && (quote.QuoteStatus != QuoteStatus.PendingOrderUploadError && quote.QuoteStatus != QuoteStatus.Ordered))
                                     {
                                         FollowUpMenuItem.Visible = !m_oAppObject.User.ValidateSecurity("CannotFollowUp");
                                         ClearFlagMenuItem.Visible = false;
                                     }
-                                    else if (quote.QuoteFlag == QuoteFlags.None && quote.QuoteStatus == QuoteStatus.PendingOrderUploadError && quote.QuoteStatus == QuoteStatus.QuoteOrdered)
+                                    else if (quote.QuoteFlag == QuoteFlags.None && quote.QuoteStatus == QuoteStatus.PendingOrderUploadError && quote.QuoteStatus == QuoteStatus.Ordered)
                                     {
                                         FollowUpMenuItem.Visible = false;
                                         ClearFlagMenuItem.Visible = false;
                                     }
-                                    else if (quote.QuoteFlag != QuoteFlags.None && (quote.QuoteStatus != QuoteStatus.PendingOrderUploadError && quote.QuoteStatus != QuoteStatus.QuoteOrdered))
+                                    else if (quote.QuoteFlag != QuoteFlags.None && (quote.QuoteStatus != QuoteStatus.PendingOrderUploadError && quote.QuoteStatus != QuoteStatus.Ordered))
                                     {
                                         FollowUpMenuItem.Visible = !m_oAppObject.User.ValidateSecurity("CannotFollowUp");
                                         ClearFlagMenuItem.Visible = true;
@@ -1916,7 +1916,7 @@ namespace WeltaRia
                                     }
                                     else
                                     {
-                                        if (quote.QuoteStatus == QuoteStatus.QuoteOrdered)
+                                        if (quote.QuoteStatus == QuoteStatus.Ordered)
                                         {
                                             menuItemCancelOrder.Text = Strings.CancelOrder;
                                         }
@@ -2010,7 +2010,7 @@ namespace WeltaRia
                                         mnuShipOrder.Text = m_oAppObject.AppConfig.ShipOrderText;
                                         // Shipping is offered only for ordered quotes not yet
                                         // scheduled, and never for contract adjustments.
-                                        bShipOrderAvailable = (quote.QuoteStatus == QuoteStatus.QuoteOrdered && quote.ManufacturingStatus == ScheduledStatus.NotScheduled);
+                                        bShipOrderAvailable = (quote.QuoteStatus == QuoteStatus.Ordered && quote.ManufacturingStatus == ScheduledStatus.NotScheduled);
 
                                         if (quote.ChildType == ChildQuoteTypes.ContractAdjustment)
                                         {
@@ -2047,7 +2047,7 @@ namespace WeltaRia
                                     }
                                 }
 
-                                mnuServiceOrder.Visible = quote.QuoteStatus == QuoteStatus.QuoteOrdered && QuoteServiceOrderHelper.AllowServiceOrders(m_oAppObject);
+                                mnuServiceOrder.Visible = quote.QuoteStatus == QuoteStatus.Ordered && QuoteServiceOrderHelper.AllowServiceOrders(m_oAppObject);
 
                                 if ((m_oAppObject.NetworkIsAvailable) && (m_oAppObject.AppConfig.EnableContractQuoting) && (quote.QuoteStatus == QuoteStatus.PendingScratchError) && (m_oAppObject.User.ValidateSecurity("CanEditTemplates")))
                                 {
@@ -2061,7 +2061,7 @@ namespace WeltaRia
                                 mnuManufacturingDetails.Visible = m_oAppObject.User.Manufacturer && m_oAppObject.User.ValidateSecurity("AllowManufacturingDetailsSearch") && m_oAppObject.RemoteDataAccessSQL.IsCalnovioEnvironment();
                                 mnuItemRemoveFromProjectTree.Visible = m_oAppObject.User.Manufacturer && m_oAppObject.User.ValidateSecurity("InternalUserKeepsRecentQuotes");
                                 mnuItmContractAdjustment.Visible = m_oAppObject.User.Manufacturer && m_oAppObject.AppConfig.ContractAdjustmentsEnabled && m_oAppObject.User.ValidateSecurity("ContractAdjustments");
-                                mnuServiceOrder.Visible = quote.QuoteStatus == QuoteStatus.QuoteOrdered && QuoteServiceOrderHelper.AllowServiceOrders(m_oAppObject);
+                                mnuServiceOrder.Visible = quote.QuoteStatus == QuoteStatus.Ordered && QuoteServiceOrderHelper.AllowServiceOrders(m_oAppObject);
                                 if (!m_oAppObject.AppConfig.AllowPrintingOfPendingOrders && quote.QuoteStatus == QuoteStatus.PendingOrderWithErrors)
                                 {
                                     menuItemPrint.Visible = false;
@@ -2152,11 +2152,11 @@ namespace WeltaRia
                                 {
                                     ClearErrorMenuItem.Visible = true;
                                 }
-                                if (quote.QuoteFlag == QuoteFlags.None && (quote.QuoteStatus != QuoteStatus.PendingOrderUploadError && quote.QuoteStatus != QuoteStatus.QuoteOrdered))
+                                if (quote.QuoteFlag == QuoteFlags.None && (quote.QuoteStatus != QuoteStatus.PendingOrderUploadError && quote.QuoteStatus != QuoteStatus.Ordered))
                                 {
                                     FollowUpMenuItem.Visible = !m_oAppObject.User.ValidateSecurity("CannotFollowUp");
                                 }
-                                else if (quote.QuoteFlag != QuoteFlags.None && (quote.QuoteStatus != QuoteStatus.PendingOrderUploadError && quote.QuoteStatus != QuoteStatus.QuoteOrdered))
+                                else if (quote.QuoteFlag != QuoteFlags.None && (quote.QuoteStatus != QuoteStatus.PendingOrderUploadError && quote.QuoteStatus != QuoteStatus.Ordered))
                                 {
                                     FollowUpMenuItem.Visible = !m_oAppObject.User.ValidateSecurity("CannotFollowUp");
                                     ClearFlagMenuItem.Visible = true;
@@ -2172,7 +2172,7 @@ namespace WeltaRia
                                 {
                                     UpdatePKMenuItem.Enabled = false;
                                 }
-                                else if (((m_oAppObject.AppConfig.DisableResaveOrderedQuote && quote.QuoteStatus == QuoteStatus.QuoteOrdered) || (m_oAppObject.AppConfig.DisableReSaveOrderHeldQuote && quote.QuoteStatus == QuoteStatus.OrderHeld)) && !this.IsQuoteOpen(quote.QuoteID))
+                                else if (((m_oAppObject.AppConfig.DisableResaveOrderedQuote && quote.QuoteStatus == QuoteStatus.Ordered) || (m_oAppObject.AppConfig.DisableReSaveOrderHeldQuote && quote.QuoteStatus == QuoteStatus.OrderHeld)) && !this.IsQuoteOpen(quote.QuoteID))
                                 {
                                     UpdatePKMenuItem.Enabled = false;
                                 }

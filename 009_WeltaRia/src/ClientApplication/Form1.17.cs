@@ -412,9 +412,9 @@ namespace WeltaRia.ClientApplication
             if (m_oQuoteControl.CurrentQuote != null && m_oQuoteControl.CurrentQuote.ReadOnly)
             {
                 // A read-only quote is blocked only when it is tracked in m_oCQ with any dirty
-                // state other than Off, so both light and heavy changes block it.
+                // state other than None, so both light and heavy changes block it.
                 if (m_oCQ != null && m_oCQ.ContainsKey(m_oQuoteControl.CurrentQuote.QuotationID) &&
-                        m_oCQ[m_oQuoteControl.CurrentQuote.QuotationID].eIsDirty != DirtyStatus.Off)
+                        m_oCQ[m_oQuoteControl.CurrentQuote.QuotationID].eIsDirty != DirtyStatus.None)
                 {
                     DisplayDirtyReadOnlyDesignCannotBePrintedMessage();
                     return;
@@ -501,7 +501,7 @@ namespace WeltaRia.ClientApplication
             //HEAVY must happen if it is heavy, even if it was light before
             if (fHeavy)
                 oCQ.eIsDirty = DirtyStatus.Heavy;
-            else if (oCQ.eIsDirty == DirtyStatus.Off)
+            else if (oCQ.eIsDirty == DirtyStatus.None)
                 oCQ.eIsDirty = DirtyStatus.Light;
 
             // CurrentQuote is written back to the dictionary after the change. If it is a struct,

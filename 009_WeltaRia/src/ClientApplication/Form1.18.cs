@@ -316,7 +316,7 @@ namespace WeltaRia.ClientApplication
 
                     // A blocked quote can be printed only once it is saved or while it is pending
                     // a PO.
-                    this.EnablePrinting(oCQt.eIsDirty == DirtyStatus.Saved || oCQt.oCurrentOpenQuote.Status == QuoteStatus.qsPendingPO);
+                    this.EnablePrinting(oCQt.eIsDirty == DirtyStatus.None || oCQt.oCurrentOpenQuote.Status == QuoteStatus.qsPendingPO);
 
                     toolBarButtonSendQuote.Enabled = false;
                     toolBarButtonCreateTemplate.Enabled = false;
@@ -407,8 +407,8 @@ namespace WeltaRia.ClientApplication
                                         // Booking stays available while there are unsaved changes.
                                         // Once saved, it needs a server update more than one
                                         // minute after booking plus the ReOrderQuote right.
-                                        if (oCQt.eIsDirty != DirtyStatus.Saved ||
-                                            (oCQt.eIsDirty == DirtyStatus.Saved && oQuote.BookDate != oQuote.LastServerUpdate && eTSslt > eTs100
+                                        if (oCQt.eIsDirty != DirtyStatus.None ||
+                                            (oCQt.eIsDirty == DirtyStatus.None && oQuote.BookDate != oQuote.LastServerUpdate && eTSslt > eTs100
                                           && this.AppObject.User.ValidateSecurity("ReOrderQuote")))
                                         {
                                             this.toolBarButtonContractBook.Enabled = AppObject.NetworkIsAvailable;
@@ -589,12 +589,12 @@ namespace WeltaRia.ClientApplication
 
                 //programming point to configure the toolbar buttons
                 List<ProgrammingPoints.ToolBarButtonTypesForPP> oEnabledList = BuildEnabledButtonList();
-                // The dirty argument is true for every state other than Saved, including
+                // The dirty argument is true for every state other than None, including
                 // SavedButUnordered.
                 ProgrammingPoints.BeforeEnableToolBarButtonsInfo oEnableInfo =
                     new ProgrammingPoints.BeforeEnableToolBarButtonsInfo(new List<ProgrammingPoints.ToolBarButtonTypesForPP>(),
                         new List<ProgrammingPoints.ToolBarButtonTypesForPP>(),
-                        oEnabledList, oQuote, AppObject, (oCQt.eIsDirty != DirtyStatus.Saved), bOrderedAlready);
+                        oEnabledList, oQuote, AppObject, (oCQt.eIsDirty != DirtyStatus.None), bOrderedAlready);
                 // The extension runs after all built-in rules, so its enable, disable and
                 // visibility lists have the last word. The only exceptions are the
                 // CannotPrintQuote check and the separator logic at the end.

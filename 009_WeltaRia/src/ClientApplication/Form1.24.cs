@@ -620,7 +620,7 @@ namespace WeltaRia.ClientApplication {
             Cursor.Current = Cursors.WaitCursor;
             LockReason lock_reason = oDataAccess.QuoteLocked(gQuoteID);
             // A general lock failure is treated like no lock, so the flag can still be edited.
-            if (lock_reason == LockReason.NotLocked || lock_reason == LockReason.CheckedOutByMe || lock_reason == LockReason.GeneralLockFailed) {
+            if (lock_reason == LockReason.NotLocked || lock_reason == LockReason.LockedByCurrentUser || lock_reason == LockReason.GeneralLockFailed) {
                 clsQuoteFlag oQuoteFlagData = new clsQuoteFlag();
                 // Open quotes take the flag from memory. Non-manufacturers read it from storage.
                 // Manufacturers must open the quote first.

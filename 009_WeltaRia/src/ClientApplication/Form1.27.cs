@@ -130,7 +130,7 @@ namespace WeltaRia.ClientApplication
 							ResetSpecialOrderBOM = SpecialOrderShared.ResetSpecialOrderBOMOnCopy(pQuote.HasSpecialOrderLines(), AppObject),	
 							KeepSpecialOrderPricing = AppObject.AppConfig.PKSetsSpecialOrderPrice,
 							KeepVendorIndependentPricing = AppObject.AppConfig.AllowVendorIndependentPricingChanges == AllowVendorIndependentPricingChanges.ShowAll,
-							KeepContractAdjustment = preNewQuoteFormQuote.ChildType == ChildQuoteTypes.ContractTemplate && rootParentQuoteId.HasValue
+							KeepContractAdjustment = preNewQuoteFormQuote.ChildType == ChildQuoteTypes.TemplateOption && rootParentQuoteId.HasValue
 						};
 
 						CopyQuoteHelper.ProcessCopyAfterNewQuoteForm(pQuote, preNewQuoteFormQuote, AppObject, openNewRevision, m_oProgrammingPoints, quoteResets);
@@ -269,7 +269,7 @@ namespace WeltaRia.ClientApplication
 								saveQuoteInfo = new SaveQuoteInfo(AppObject, preNewQuoteFormQuote, false);
 
 								m_oProgrammingPoints.BeforeQuoteSaveEvent(saveQuoteInfo);
-								if (preNewQuoteFormQuote.ChildType == ChildQuoteTypes.ContractTemplate)
+								if (preNewQuoteFormQuote.ChildType == ChildQuoteTypes.TemplateOption)
 								{
 									// For a template option, the root parent is needed before
 									// saving. GetValueOrDefault yields Guid.Empty when no root was
@@ -285,7 +285,7 @@ namespace WeltaRia.ClientApplication
 								{
 									foreach (QuoteRelationShip child in pQuote.ChildQuotes)
 									{
-										if (child.ChildType == ChildQuoteTypes.ContractTemplate)
+										if (child.ChildType == ChildQuoteTypes.TemplateOption)
 										{
 											// Template options exist so ask if they want to be copied as well
 											string templateName = AppObject.AppConfig.SystemNameTemplateSingular;
@@ -293,7 +293,7 @@ namespace WeltaRia.ClientApplication
 											// When the source is itself a template option, no
 											// prompt is shown. Ignore is then treated like OK
 											// below, so its own options are copied without asking.
-											dr = pQuote.ChildType == ChildQuoteTypes.ContractTemplate ? DialogResult.Ignore : ZALDETIABox.Show(Strings.WouldYouLikeToCopyAll + templateName + Strings.OptionsAndCreateANew + templateName + "?", Strings.Copy + templateName, MessageBoxButtons.YesNo);
+											dr = pQuote.ChildType == ChildQuoteTypes.TemplateOption ? DialogResult.Ignore : ZALDETIABox.Show(Strings.WouldYouLikeToCopyAll + templateName + Strings.OptionsAndCreateANew + templateName + "?", Strings.Copy + templateName, MessageBoxButtons.YesNo);
 
 											if (dr == DialogResult.Yes)
 											{
@@ -322,7 +322,7 @@ namespace WeltaRia.ClientApplication
 												preNewQuoteFormQuote.Status = QuoteStatus.QuoteTemplate;
 												CopyTemplateOptions(pQuote, preNewQuoteFormQuote, rootParentQuoteId);
 											}
-											// Only the first contract template child triggers
+											// Only the first template option child triggers
 											// this. CopyTemplateOptions itself walks every child
 											// relationship.
 											break;
@@ -468,7 +468,7 @@ namespace WeltaRia.ClientApplication
 			foreach (QuoteRelationShip oRelationship in oParentQuote.ChildQuotes)
 			{
 				// Copy options, but only the child template options that are not ordered
-				if (oRelationship.ChildType == ChildQuoteTypes.ContractTemplate && oRelationship.Status != QuoteStatus.Ordered)
+				if (oRelationship.ChildType == ChildQuoteTypes.TemplateOption && oRelationship.Status != QuoteStatus.Ordered)
 				{
 					// Recursive copy of one option. Nested options keep pointing at the top-level
 					// copy, because an existing rootParentQuoteId wins over this copy's ID.

@@ -478,7 +478,7 @@ namespace WeltaRia.TouchQuote
                                 {
                                     // A template quote also has its template saved to the server
                                     // after a successful upload.
-                                    if (quote.Status == QuoteStatus.IsTemplate) //Quote is a template, must be saved again so changes are to the template table they are based upon.  Template Designer Hack.
+                                    if (quote.Status == QuoteStatus.QuoteTemplate) //Quote is a template, must be saved again so changes are to the template table they are based upon.  Template Designer Hack.
                                     {
                                         clsTemplate template = new clsTemplate();
                                         template = AppObject.LocalDataAccess.GetTemplateByQuoteID(quote.QuotationID);
