@@ -2365,7 +2365,7 @@ namespace WeltaRia
 	
 									// A quote that has never been ordered is renumbered. Otherwise
 									// the master is given lineItemNumber.
-									if((oQuote.Status == QuoteStatus.Prospect || oQuote.Status == QuoteStatus.Quote 
+									if((oQuote.Status == QuoteStatus.Prospect || oQuote.Status == QuoteStatus.None 
 										|| oQuote.Status == QuoteStatus.Memo) )
                                     {
                                         if (bNotAccMode || oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Ordered)
@@ -2447,7 +2447,7 @@ namespace WeltaRia
                                 
                                 oQuote.EditLineItemMaster(oLIM);
 
-                                if ((oQuote.Status == QuoteStatus.Prospect || oQuote.Status == QuoteStatus.Quote)
+                                if ((oQuote.Status == QuoteStatus.Prospect || oQuote.Status == QuoteStatus.None)
                                     && (bNotAccMode || oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Ordered))
                                 {
                                     oQuote.ResetLineItemMasterNumber();
@@ -2582,7 +2582,7 @@ namespace WeltaRia
 									    // programming points accept it.
 									    oQuote.EditLineItemMaster(oLIM);
 
-									    if((oQuote.Status == QuoteStatus.Prospect || oQuote.Status == QuoteStatus.Quote)
+									    if((oQuote.Status == QuoteStatus.Prospect || oQuote.Status == QuoteStatus.None)
                                             && (bNotAccMode || oQuote.FirstOrderDate == DateTime.MinValue && oQuote.Status != QuoteStatus.Ordered))
                                         {
                                             oQuote.ResetLineItemMasterNumber();

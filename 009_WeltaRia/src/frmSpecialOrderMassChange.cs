@@ -648,7 +648,7 @@ namespace WeltaRia
 			{
 				// This reads the status the quote had when it was loaded, before the
 				// UpdateQuoteStatus calls below change it.
-				if(oQuote.Status == QuoteStatus.Waiting_On_Engineering)
+				if(oQuote.Status == QuoteStatus.Engineering)
 				{
 					m_oAppObject.RemoteDataAccessSQL.PostEngineeringFinishedMessage(oQuote);
 				}

@@ -239,7 +239,7 @@ namespace WeltaRia.ClientApplication
                         {
 
                             //set it back to quote from format
-                            if (Quote.Status == QuoteStatus.ENG_PENDING && ! SpecialOrderHelper.QuoteHasEngineering(Quote))
+                            if (Quote.Status == QuoteStatus.Engineering && ! SpecialOrderHelper.QuoteHasEngineering(Quote))
                             {
                                 Quote.Status = QuoteStatus.NEW_QUOTE;
                             }
@@ -481,7 +481,7 @@ namespace WeltaRia.ClientApplication
 
                             //close quote and open from server for external users after further splitting the quote
                             //for manufacturer, this is done in correspondece to submission to ccs.
-                            if (Quote.Status == QuoteStatus.ENG_PENDING && !AppObject.User.Manufacturer)
+                            if (Quote.Status == QuoteStatus.Engineering && !AppObject.User.Manufacturer)
                             {
                                 // External users close an engineering-pending quote after saving.
                                 // For manufacturers this is done on submission instead.

@@ -380,7 +380,7 @@ namespace WeltaRia.ClientApplication
                                 {
                                     case QuoteStatus.qsDraft:
                                     case QuoteStatus.Certified:
-                                    case QuoteStatus.qsQuote:
+                                    case QuoteStatus.None:
                                         this.toolBarButtonContractBook.Enabled = !oQuote.HasAssessmentLineWithoutConfiguration();
                                         // A draft can become a template only if it is not already
                                         // from a template (QuoteTemplateID 0) and the network is
@@ -490,7 +490,7 @@ namespace WeltaRia.ClientApplication
                                     if (this.AppObject.User.ValidateSecurity("leadtime"))
                                         this.toolBarButtonLeadTime.Enabled = true;
                                     break;
-                                case QuoteStatus.qsQuote:
+                                case QuoteStatus.None:
                                     {
                                         if (this.AppObject.User.ValidateSecurity("certify"))
                                             toolBarButtonCertify.Enabled = true;

@@ -456,7 +456,7 @@ namespace WeltaRia.ClientApplication
                 QuoteStatus enStatus = oQuote.Status;
                 if (eLockStatus == OpenedLockStatus.Success)
                 {
-                    if (enStatus == QuoteStatus.PendingEngineeringApproval &&
+                    if (enStatus == QuoteStatus.Engineering &&
                         !AppObject.User.Manufacturer)
                     {
                         // Dealer access is checked only when edits before an engineer is assigned
