@@ -238,12 +238,12 @@ namespace ZALDETIA.HelperClasses
             #region Call Old Paradigm
             if (quote != null)
             {
-                if (quote.Status == QuoteStatus.quoteOpen
-                    || (quote.Status == QuoteStatus.quoteOrdered
+                if (quote.Status == QuoteStatus.None
+                    || (quote.Status == QuoteStatus.Ordered
                         && appObject.User.ValidateSecurity("ReOrderQuote")
-                    || (quote.Status == QuoteStatus.quotePriced
+                    || (quote.Status == QuoteStatus.Certified
                         || quote.Status == QuoteStatus.quoteWholesale
-                        || quote.Status == QuoteStatus.quotePriced
+                        || quote.Status == QuoteStatus.Certified
                         && appObject.AppConfig.UpdateCertifedPricing)))
                 {
                     for (int intCounter = 0; intCounter < quote.LineItemMasters.Count; intCounter++)
@@ -679,12 +679,12 @@ namespace ZALDETIA.HelperClasses
 
         public static bool CanUpdateQuoteDiscount(float quoteDiscountValue, clsQuotation quote, ZALDETIA.ApplicationObject.clsApplicationObject appObject, bool reorderAllowed)
         {
-            // Open quotes always qualify. Ordered quotes need reorderAllowed, and priced quotes
+            // Open quotes always qualify. Ordered quotes need reorderAllowed, and certified quotes
             // need UpdateCertifedPricing.
-            bool quoteTypeAllowsUpdateOfUnitNet = (quote.Status == QuoteStatus.quoteOpen
-                    || (quote.Status == QuoteStatus.quoteOrdered)
+            bool quoteTypeAllowsUpdateOfUnitNet = (quote.Status == QuoteStatus.None
+                    || (quote.Status == QuoteStatus.Ordered)
                         && reorderAllowed)
-                        || (quote.Status == QuoteStatus.quotePriced
+                        || (quote.Status == QuoteStatus.Certified
                             && appObject.AppConfig.UpdateCertifedPricing);
 
             // -1 means no discount was entered, so nothing can be updated even for an open quote.

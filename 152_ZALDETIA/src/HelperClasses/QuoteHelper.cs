@@ -125,8 +125,8 @@ namespace ZALDETIA.HelperClasses
                 quoteLockStatus = OpenedLockStatus.ReadOnly;
             }
 
-            // QuoteInOrderWaitingAck or a quote in the order workflow queue
-            else if (quoteStatus == QuoteStatus.QuoteInOrderWaitingAck ||
+            // PendingOrderAck or a quote in the order workflow queue
+            else if (quoteStatus == QuoteStatus.PendingOrderAck ||
                      (quoteStatus != QuoteStatus.Canceled && quoteWorkflowQueueStatus > 0 && appObject.User.ValidateSecurity("OrderStartWorkflow")))
             {
                 // A user with ReOrderQuote leaves this branch with ReadWrite. Because this is an
@@ -196,7 +196,7 @@ namespace ZALDETIA.HelperClasses
                     quoteLockStatus = OpenedLockStatus.ReadOnly;
                 }
             }
-            else if (quoteStatus == QuoteStatus.QuoteUpdatePending)
+            else if (quoteStatus == QuoteStatus.PendingCreditHold)
             {
                 // For quotes pending a credit hold, only users who can override the hold may edit.
                 // Everyone else gets ReadOnly.
@@ -208,10 +208,10 @@ namespace ZALDETIA.HelperClasses
                     quoteLockStatus = OpenedLockStatus.ReadOnly;
                 }
             }
-            else if (quoteStatus == QuoteStatus.UpdatingInventory)
+            else if (quoteStatus == QuoteStatus.PendingPrePayNumber)
             {
-                // The UpdatingInventory status is treated as pending a prepay number. Only users
-                // with CanOrderCustomPrepay keep edit access.
+                // For orders pending a prepay number, only users with CanOrderCustomPrepay keep
+                // edit access.
                 if (!appObject.User.ValidateSecurity("CanOrderCustomPrepay"))
                 {
                     message = Strings.ThisOrderHasBeenHeldAndIsPendingPrepayNumberAnyChangesYouMakeWillNotBeAbleToBeSavedThisOrderIsReadOnly;
@@ -272,12 +272,12 @@ namespace ZALDETIA.HelperClasses
                 // opened in this state can still be saved.
                 quoteLockStatus = OpenedLockStatus.ReadOnly_ProactiveRecertification;
             }
-            else if (quoteStatus == QuoteStatus.QuoteWaitingForEngineering &&
+            else if (quoteStatus == QuoteStatus.Engineering &&
                      appObject.AppConfig.AllowSpecialOrderUnitModifyBeforeAssignToEngineer && specialOrderOwnerUserID == Guid.Empty)
             {
                 // Do nothing here -- let special order pass to editable state
             }
-            else if (quoteStatus == QuoteStatus.QuoteWaitingForEngineering && !appObject.AppConfig.AllowEngineeringQuoteEdits &&
+            else if (quoteStatus == QuoteStatus.Engineering && !appObject.AppConfig.AllowEngineeringQuoteEdits &&
                      !appObject.User.ValidateSecurity("Engineer"))
             {
                 message = Strings.ThisQuoteIsWaitingForEngineeringAnyChangesYouMakeWillNotBeAbleToBeSavedThisQuoteIsReadOnly;
@@ -302,7 +302,7 @@ namespace ZALDETIA.HelperClasses
                     quoteLockStatus = OpenedLockStatus.ReadOnly;
                 }
             }
-            else if (quoteStatus == QuoteStatus.PendingWorkflowCompletion)
+            else if (quoteStatus == QuoteStatus.PendingWorkflow)
             {
                 // Workflow locking applies only when the configuration requires workflow security.
                 if (appObject.AppConfig.RequireWorkflowSecurity && !appObject.User.ValidateSecurity("CanEditWorkflowQuotes"))
@@ -666,7 +666,7 @@ namespace ZALDETIA.HelperClasses
             // Overriding the address always requires OverRideShipAddress. On ordered or
             // awaiting-acknowledgment quotes, changing it also requires
             // OverRideCustomerAfterOrder.
-            if (quotestatus == QuoteStatus.Ordered || quotestatus == QuoteStatus.QuoteInOrderWaitingAck)
+            if (quotestatus == QuoteStatus.Ordered || quotestatus == QuoteStatus.PendingOrderAck)
             {
                 if (user.ValidateSecurity("OverRideCustomerAfterOrder"))
                 {

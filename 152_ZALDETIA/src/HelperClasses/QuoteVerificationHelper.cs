@@ -483,16 +483,16 @@ namespace ZALDETIA.HelperClasses
 
             switch (PendingStatus)
             {
-                case QuoteStatus.Certify:
+                case QuoteStatus.Certified:
                     return m_oAppConfig.RequireQuoteVerificationForQuoteCertify;
 
-                case QuoteStatus.Engineer:
+                case QuoteStatus.Submitted:
                     return m_oAppConfig.RequireQuoteVerificationForQuoteEngineer;
 
                 case QuoteStatus.Ordered:
                     return m_oAppConfig.RequireQuoteVerificationForQuoteOrder;
 
-                // Statuses other than Certify, Engineer and Ordered never require verification.
+                // Statuses other than Certified, Submitted and Ordered never require verification.
                 default:
                     return false;
             }
@@ -518,11 +518,11 @@ namespace ZALDETIA.HelperClasses
             // Now check the application config to see if verification is required at all
             switch (PendingStatus)
             {
-                case QuoteStatus.Certify:
+                case QuoteStatus.Certified:
                     bRequireQuoteVerificationForCurrentMode = m_oAppConfig.RequireQuoteVerificationForQuoteCertify;
                     break;
 
-                case QuoteStatus.Engineer:
+                case QuoteStatus.Submitted:
                     bRequireQuoteVerificationForCurrentMode = m_oAppConfig.RequireQuoteVerificationForQuoteEngineer;
                     break;
 
@@ -606,14 +606,14 @@ namespace ZALDETIA.HelperClasses
         {
             QuoteVerificationPendingActions ePendingAction;
 
-            // Only Certify, Engineer and Ordered map to a pending action. For any other status,
+            // Only Certified, Submitted and Ordered map to a pending action. For any other status,
             // false is returned and no hold is created.
             switch (PendingStatus)
             {
-                case QuoteStatus.Certify:
+                case QuoteStatus.Certified:
                     ePendingAction = QuoteVerificationPendingActions.CertifyQuote;
                     break;
-                case QuoteStatus.Engineer:
+                case QuoteStatus.Submitted:
                     ePendingAction = QuoteVerificationPendingActions.EngineerQuote;
                     break;
                 case QuoteStatus.Ordered:

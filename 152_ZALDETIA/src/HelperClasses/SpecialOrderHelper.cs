@@ -111,11 +111,11 @@ public class SpecialOrderHelper
         }
         else if (quote.WasBooked)
         {
-            quote.Status = QuoteStatus.OleQuoteOnly;
+            quote.Status = QuoteStatus.Booked;
         }
         else if (quote.ContractDate != DateTime.MinValue)
         {
-            quote.Status = QuoteStatus.Archived;
+            quote.Status = QuoteStatus.Contracted;
         }
         else if (Convert.ToBoolean(quote.WasCertified))
         {

@@ -38,11 +38,11 @@ public class SubmitEngineeringHelper
                         retVal = HaveEngineerQuotes(quote);
                         break;
                     case QuoteStatus.Certified:
-                    case QuoteStatus.Archived:
-                    case QuoteStatus.OleQuoteOnly:
+                    case QuoteStatus.Contracted:
+                    case QuoteStatus.Booked:
                         retVal = HaveEngineerQuotes(quote);
                         break;
-                    case QuoteStatus.Hold:
+                    case QuoteStatus.OrderHeld:
                         if (appObject.User.ValidateSecurity("CanReleaseHeldOrders") || appObject.User.ValidateSecurity("CanEditHeldOrders"))
                         {
                             retVal = HaveEngineerQuotes(quote);

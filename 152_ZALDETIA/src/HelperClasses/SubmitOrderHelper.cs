@@ -76,7 +76,7 @@ namespace ZALDETIA.HelperClasses {
 					// enabled.
 					if (!applicationDisabled && quote.LineItemMasters.Count > 0) {
 						switch (quote.Status) {
-							case QuoteStatus.Quote:
+							case QuoteStatus.None:
 								if (!appObject.AppConfig.CertifyVisible && !appObject.AppConfig.ShowContractingBookingButton) {
 									if (allowedToModifyQuote) {
 										ApplyLineColorToOrderEnabled(appObject, quote, ref result, ref disableOrder);
@@ -126,7 +126,7 @@ namespace ZALDETIA.HelperClasses {
 								}
 								break;
 
-							case QuoteStatus.OnCreditHold:
+							case QuoteStatus.PendingCreditHold:
 								if (appObject.User.ValidateSecurity("CanOverrideCreditHold")) {
 									ApplyLineColorToOrderEnabled(appObject, quote, ref result, ref disableOrder);
 								}
@@ -135,7 +135,7 @@ namespace ZALDETIA.HelperClasses {
 								}
 								break;
 
-							case QuoteStatus.CustomPrepaymentOrder:
+							case QuoteStatus.PendingPrePayNumber:
 								if (appObject.User.ValidateSecurity("CanOrderCustomPrepay")) {
 									ApplyLineColorToOrderEnabled(appObject, quote, ref result, ref disableOrder);
 								}
@@ -803,7 +803,7 @@ namespace ZALDETIA.HelperClasses {
 					rc = false;
 				}
 
-				if (rc && targetStatus == QuoteStatus.Certify) {
+				if (rc && targetStatus == QuoteStatus.Certified) {
 					// Unapproved special-order lines are gathered only for certification. When
 					// lead-time skipping is on they produce a LeadTimeSkipLines message that does
 					// not clear rc. Otherwise they block certification.
@@ -833,7 +833,7 @@ namespace ZALDETIA.HelperClasses {
 
 				if (rc) {
 					if (targetStatus == QuoteStatus.Accept
-					 || targetStatus == QuoteStatus.Certify
+					 || targetStatus == QuoteStatus.Certified
 					 || targetStatus == QuoteStatus.Project ||
 						 targetStatus == QuoteStatus.SpecialPending) {
 						// check for LIMs with Assessments but NO configurations
@@ -1435,7 +1435,7 @@ namespace ZALDETIA.HelperClasses {
 			}
 
 			if (appObject.AppConfig.CertifyVisible) {
-				if (appObject.AppConfig.AllowAllUserSkipCertify && (quote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Quote || quote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Retrieved)) {
+				if (appObject.AppConfig.AllowAllUserSkipCertify && (quote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.None || quote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Retrieved)) {
 					quote.ExpirationDate = System.DateTime.Today.AddDays(nExpDays);
 					quote.XMLCertificate = GenerateXMLCertificate(quote);
 				}
@@ -1451,8 +1451,8 @@ namespace ZALDETIA.HelperClasses {
 						&& quote.Status != ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Ordered
 						&& quote.Status != ZALDETIA.CommonLibrary.Quotation.QuoteStatus.SpecialPending
 						&& quote.Status != ZALDETIA.CommonLibrary.Quotation.QuoteStatus.OrderHeld
-						&& quote.Status != ZALDETIA.CommonLibrary.Quotation.QuoteStatus.OnCreditHold
-						&& quote.Status != ZALDETIA.CommonLibrary.Quotation.QuoteStatus.CustomPrepaymentOrder
+						&& quote.Status != ZALDETIA.CommonLibrary.Quotation.QuoteStatus.PendingCreditHold
+						&& quote.Status != ZALDETIA.CommonLibrary.Quotation.QuoteStatus.PendingPrePayNumber
 						&& quote.Status != ZALDETIA.CommonLibrary.Quotation.QuoteStatus.serviceOrder) {
 						
 						return new InvalidQuoteMessage(new ValidQuoteResult() { IsValid = false }, ZALDETIA.HelperClasses.Resources.Strings.ThisQuotationHasNotBeenCertifiedPleaseCertifyTheQuotationBeforeOrdering, ErrorTypes.HardStop, false);
@@ -1465,7 +1465,7 @@ namespace ZALDETIA.HelperClasses {
 					}
 
 					if (appObject.User.Manufacturer) {
-						if (quote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Quote || quote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Retrieved) {
+						if (quote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.None || quote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Retrieved) {
 							quote.ExpirationDate = System.DateTime.Today.AddDays(nExpDays);
 							quote.XMLCertificate = GenerateXMLCertificate(quote);
 						}
@@ -1523,12 +1523,12 @@ namespace ZALDETIA.HelperClasses {
 		public static bool AllowLineUpdatesForPendingOrder(ApplicationConfiguration.clsApplicationConfiguration appConfig, clsQuotation quote) {
 			return (
 				!appConfig.CertifyVisible
-				|| quote.Status == CommonLibrary.Quotation.QuoteStatus.Quote
+				|| quote.Status == CommonLibrary.Quotation.QuoteStatus.None
 				|| quote.Status == CommonLibrary.Quotation.QuoteStatus.Ordered
 				|| quote.Status == CommonLibrary.Quotation.QuoteStatus.SpecialPending
 				|| quote.Status == CommonLibrary.Quotation.QuoteStatus.OrderHeld
-				|| quote.Status == CommonLibrary.Quotation.QuoteStatus.OnCreditHold
-				|| quote.Status == CommonLibrary.Quotation.QuoteStatus.CustomPrepaymentOrder
+				|| quote.Status == CommonLibrary.Quotation.QuoteStatus.PendingCreditHold
+				|| quote.Status == CommonLibrary.Quotation.QuoteStatus.PendingPrePayNumber
 			);
 		}
 
