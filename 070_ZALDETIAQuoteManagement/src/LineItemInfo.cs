@@ -1003,7 +1003,7 @@ namespace ZALDETIA.QuoteManagement
 							// in engineering, completed with ReOrderQuote, or certified with
 							// certified-pricing updates on.
 							bool bCascadeDiscountsToChildren = (m_fQuoteDiscount != -1) && 
-                                (m_oQuote.Status == QuoteStatus.InEngineering
+                                (m_oQuote.Status == QuoteStatus.Engineering
                                 || (m_oQuote.Status == QuoteStatus.Completed && m_oAppObject.User.ValidateSecurity("ReOrderQuote"))
                                 || (m_oQuote.Status == QuoteStatus.Certified && m_oAppObject.AppConfig.UpdateCertifedPricing));
                             

@@ -1196,7 +1196,7 @@ namespace WeltaRia
         }
 
         /// <summary>
-        /// The template tab is editable only for a quote configured from a template. The user also
+        /// The template tab is editable only for a template quote (QuoteTemplate). The user also
         /// needs template edit rights, a network connection, and a completed global price change
         /// sync. Manufacturer users and read-only views load the template locally. Others fetch it
         /// remotely; a failed fetch gives a null template and a read-only tab.
@@ -1210,7 +1210,7 @@ namespace WeltaRia
             {
                 Template = oAppObject.DataAccess.GetTemplateByID(this.m_oQuote.QuoteTemplateID);
             }
-            else if (m_oQuote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.ConfiguredUsingTemplate)
+            else if (m_oQuote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.QuoteTemplate)
             {
                 if (this.oAppObject.User.ValidateSecurity("CanEditTemplates") && oAppObject.NetworkIsAvailable && bGPCOK)
                 {
@@ -1465,7 +1465,7 @@ namespace WeltaRia
                     }
                 }
 
-                if (m_oQuote.QuoteTemplateID != 0 || m_oQuote.Status == QuoteStatus.ConfiguredUsingTemplate)	// 1.0.0.49 - 34693, 15107
+                if (m_oQuote.QuoteTemplateID != 0 || m_oQuote.Status == QuoteStatus.QuoteTemplate)	// 1.0.0.49 - 34693, 15107
                 {
                     if (!oAppObject.User.ValidateSecurity("HideTemplateTab"))
                     {
@@ -2683,7 +2683,7 @@ namespace WeltaRia
 
         public void SaveTemplateInfo()
         {
-            if (ctlTemplateInfo1 != null && m_oQuote.Status == QuoteStatus.ConfiguredUsingTemplate &&
+            if (ctlTemplateInfo1 != null && m_oQuote.Status == QuoteStatus.QuoteTemplate &&
                 ctlTemplateInfo1.IsTemplateEditable)
             {
                 ctlTemplateInfo1.SaveData();

@@ -128,7 +128,7 @@ namespace WeltaRia
 
             // Shown only for service child quotes that are not retail service. Whether it is
             // enabled is decided later, in quote view only.
-            this.tsbtnServiceQuote.Visible = (m_oQuote.ChildType == Quotation.ChildQuoteTypes.ServiceQuote
+            this.tsbtnServiceQuote.Visible = (m_oQuote.ChildType == Quotation.ChildQuoteTypes.ServiceOrder
                 && m_oQuote.ServiceType != Quotation.ServiceTypes.RetailService);
 
             // This keeps its CannotBeCanceled default unless quote view computes it for a selected line. So in
@@ -452,7 +452,7 @@ namespace WeltaRia
                 if (m_bOpenFromOrderHoldForm
                     && userObject.Manufacturer
                     && AppConfig.EnableQuoteVerificationQueue
-                    && m_oQuote.Status == Quotation.QuoteStatus.Hold
+                    && m_oQuote.Status == Quotation.QuoteStatus.OrderHeld
                     && userObject.ValidateSecurity("CanVerifyQuotes"))
                 {
                     tsbtnVerifyQuote.Visible = true;

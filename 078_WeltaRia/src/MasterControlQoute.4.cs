@@ -166,10 +166,10 @@ namespace WeltaRia
 				m_oEditItemShared.UpdateQuoteAfterLineChanges(m_oQuote, this.fCustomerDiscount);
 				this.LineItemEdited(oLIM.LineItemMasterID);
 
-				if (m_oQuote.Status == CommonLibrary.Quotation.QuoteStatus.Quote || m_oQuote.Status == CommonLibrary.Quotation.QuoteStatus.OrderHeld)
+				if (m_oQuote.Status == CommonLibrary.Quotation.QuoteStatus.None || m_oQuote.Status == CommonLibrary.Quotation.QuoteStatus.OrderHeld)
 				{
 					// Line-master numbers are reset on a quote that has never been ordered and is
-					// not a drop-ship order. For Quote and Order_Hold status,
+					// not a drop-ship order. For None (an open quote) and OrderHeld status,
 					// bResetNumberAfterDelete also forces a reset. In every other case this master
 					// keeps its original number.
 					if (this.bResetNumberAfterDelete || ((m_oQuote.FirstOrderDate == DateTime.MinValue) && (m_oQuote.Status != CommonLibrary.Quotation.QuoteStatus.Drop_Ship_Order)))

@@ -107,9 +107,9 @@ namespace WeltaRia
 					{
 						if (oLIM.IsDealerVendorLine)
 						{
-							// A service-repair placeholder line on a vendor line has its own
+							// A service order's placeholder line on a vendor line has its own
 							// editor, and the shared toolbar refresh is skipped by returning.
-							if (m_oQuote.ChildType == ChildQuoteTypes.ServiceRepair && oLIM.DMSServicePlaceholder)
+							if (m_oQuote.ChildType == ChildQuoteTypes.ServiceOrder && oLIM.DMSServicePlaceholder)
 							{
 								EditServiceOrderVendorLine(oLIM);
 								return;

@@ -114,9 +114,9 @@ namespace WeltaRia
                 else
                 {
                     // Allow order service line editing for dealer vendor lines
-                    if (this.m_oQuote.ChildType == ChildQuoteTypes.OrderService)
+                    if (this.m_oQuote.ChildType == ChildQuoteTypes.ServiceOrder)
                     {
-                        // Allow OrderServiceOrder quote to edit the selected line(vendor line only), for capturing the change in DealerVendor.IVStatus
+                        // Allow a service order to edit the selected line(vendor line only), for capturing the change in DealerVendor.IVStatus
                         if (oLIM.IsDealerVendorLine && oLIM.DMSServicePlaceholder)
                         {
                             EditServiceOrderVendorLine(oLIM);

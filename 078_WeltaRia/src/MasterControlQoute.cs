@@ -300,7 +300,7 @@ namespace WeltaRia
                 wpfLineItemControl.LineItemContainer.AllowDragAndDropReNumbering = false;
             }
             else if (m_oQuote.Status == QuoteStatus.InProcess
-               || m_oQuote.Status == QuoteStatus.Hold
+               || m_oQuote.Status == QuoteStatus.OrderHeld
                || m_oQuote.Status == QuoteStatus.Presentation)
             {
                 wpfLineItemControl.LineItemContainer.AllowDragAndDropReNumbering = bDragNDropInside;

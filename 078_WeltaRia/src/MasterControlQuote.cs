@@ -324,7 +324,7 @@ namespace WeltaRia
         /// This is only needed if the preference to disable renumbering for special orders is enabled.
         /// All lines must:
         /// 1) not have it's EngineeringDate turned on
-        /// 2) have a quote status of Quote/Estimate
+        /// 2) have a quote status of None (an open quote)
         /// 3) not line be involved in a special order
         /// </summary>
         /// <returns></returns>
@@ -334,10 +334,10 @@ namespace WeltaRia
             // When this setting is off, renumbering is always allowed and no line is examined.
             if (AppConfig.DisableLineRenumberingForSpecialOrder)
             {
-                // Any engineering date, any status other than Quote, or an empty quote blocks
+                // Any engineering date, any status other than None, or an empty quote blocks
                 // renumbering outright, before the lines are examined.
                 if (m_oQuote.EngineeringDate > DateTime.MinValue
-                    || m_oQuote.Status != QuoteStatus.Quote
+                    || m_oQuote.Status != QuoteStatus.None
                     || m_oQuote.LineItemMasterCount() == 0 )
                 {
                     // If we have a master line and are in a special order we cannot renumber the quote.

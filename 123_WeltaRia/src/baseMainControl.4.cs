@@ -708,7 +708,7 @@ namespace WeltaRia
                     {
                         switch (oQuote.Status)
                         {
-                            case ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Quote:
+                            case ZALDETIA.CommonLibrary.Quotation.QuoteStatus.None:
                             case ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Submitted:
                             case ZALDETIA.CommonLibrary.Quotation.QuoteStatus.VoidedStruckOff:
                             case ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Voided:

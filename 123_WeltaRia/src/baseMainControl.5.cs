@@ -493,7 +493,7 @@ namespace WeltaRia
 			// Ordered quotes lock the header. Users with the ReOrderQuote right keep editing,
 			// except the purchase order may be locked by configuration. Everyone else gets a fixed
 			// list of disabled controls.
-			if(quotestatus == QuoteStatus.OrderedSumbitted || quotestatus == QuoteStatus.OrderedUnsubmitted)
+			if(quotestatus == QuoteStatus.Ordered || quotestatus == QuoteStatus.OrderedUnsubmitted)
 			{
 				if(clsUserObject.ValidateSecurity("ReOrderQuote"))
 				{

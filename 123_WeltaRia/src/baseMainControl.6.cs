@@ -37,8 +37,8 @@ namespace WeltaRia
 
 		private bool CreditHoldEnabledSpecialHandling(BaseQuoteHeaderField Field, object EnabledSpecialHandlingParameters)
 		{
-			// Credit hold override is only editable while the quote is in Credit_Hold status.
-			return oQuote != null && oQuote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Credit_Hold;
+			// Credit hold override is only editable while the quote is in PendingCreditHold status.
+			return oQuote != null && oQuote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.PendingCreditHold;
 		}
 		private bool AlternateQuoteEnabledSpecialHandling(BaseQuoteHeaderField Field, object EnabledSpecialHandlingParameters)
 		{

@@ -47,13 +47,13 @@ namespace WeltaRia
             if (oQuote == null)
                 return;
 
-            // For orders and final invoices, the needed-by date is moved only for users with
+            // For ordered and invoiced quotes, the needed-by date is moved only for users with
             // ReOrderQuote. For the statuses listed next, it is left as it is. Any other status is
             // moved to the first valid shipping day.
             switch (oQuote.Status)
             {
                 case QuoteStatus.Ordered:
-                case QuoteStatus.FInv:
+                case QuoteStatus.Invoiced:
                     if (clsUserObject.ValidateSecurity("ReOrderQuote"))
                         FindFirstValidShippingDay();
                     break;
@@ -598,8 +598,8 @@ namespace WeltaRia
             // is asked for and the code actually changed.
             bool needUpdateTaxes = m_bCopyTaxCode || (ForceUpdateLines && isDifferentTaxCode);
 
-            // Orders and final invoices are updated only for users with ReOrderQuote.
-            if ((oQuote.Status != QuoteStatus.Ordered && oQuote.Status != QuoteStatus.FInv) || clsUserObject.ValidateSecurity("ReOrderQuote"))
+            // Ordered and invoiced quotes are updated only for users with ReOrderQuote.
+            if ((oQuote.Status != QuoteStatus.Ordered && oQuote.Status != QuoteStatus.Invoiced) || clsUserObject.ValidateSecurity("ReOrderQuote"))
                 if (ZALDETIA.HelperClasses.PricingHelper.UpdateTaxesFromTaxCode(oQuote, ctc, t1Rate, t2Rate, appConfig, needUpdateTaxes))
                 {
                     bUpdated = true;

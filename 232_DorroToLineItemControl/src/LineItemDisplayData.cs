@@ -1167,7 +1167,7 @@ namespace DorroTo.LineItemControl
 					}
                     // If the line has been engineered, a user couldn't edit the comment after that engineering date
                     else if (allowEditOhwWithStatus || SharedResources.Settings.CommentLocked ||
-                     (!SharedResources.Settings.AppObject.User.Manufacturer && SharedResources.Settings.Quote.Status == QuoteStatus.EngineeringWait &&
+                     (!SharedResources.Settings.AppObject.User.Manufacturer && SharedResources.Settings.Quote.Status == QuoteStatus.Engineering &&
                       !LineItem.IsSpecialOrderProcessComplete(SharedResources.Settings.AppObject.AppConfig.GenerateWorkflowTasksForLineItemChildLines)
                       && SharedResources.Settings.Quote.EngineeringDate >= LineItemMaster.LastEngineeringTime &&
                       LineItemMaster.LastEngineeringTime != DateTime.MinValue))
@@ -3101,7 +3101,7 @@ namespace DorroTo.LineItemControl
 			}
 
 			// only service quotes are allowed to have service lines attached
-			if(oQuote == null || oQuote.ChildType != ChildQuoteTypes.Service)
+			if(oQuote == null || oQuote.ChildType != ChildQuoteTypes.ServiceOrder)
 			{
 				return false;
 			}

@@ -143,6 +143,30 @@ namespace Suite.Tests
                 Directory.Delete(dir, true);
             }
         }
+
+        // A dealer opening the notes of a line that waits for engineering (the quote sent to engineering after the line's
+        // last engineering) finds them read only.
+        [Fact]
+        public void LineNotesWindowIsReadOnlyForADealerWhileTheLineWaitsForEngineering()
+        {
+            string dir = Path.Combine(Path.GetTempPath(), "lin-" + Guid.NewGuid().ToString("N"));
+            try
+            {
+                clsApplicationObject app = App(dir);
+                var quote = new clsQuotation { Status = QuoteStatus.Engineering, EngineeringDate = DateTime.Now };
+                var lim = new clsLineItemMaster { LastEngineeringTime = DateTime.Now.AddHours(-1) };
+                var notes = new List<NoteRuntimeInformation> { new NoteRuntimeInformation(new QuoteNoteConfiguration(NoteTypes.Note1)) { IsVisible = true, IsEnabled = true } };
+                using (var form = new FormLineItemNotes(null, app, new clsLineItem(), quote, notes, lim, null))
+                {
+                    form.Show();
+                    Assert.True(((TextBox)form.Controls.Find("txtNote1", true)[0]).ReadOnly);
+                }
+            }
+            finally
+            {
+                Directory.Delete(dir, true);
+            }
+        }
             private static T Find<T>(Control form, string name) where T : Control
         {
             return (T)form.Controls.Find(name, true)[0];

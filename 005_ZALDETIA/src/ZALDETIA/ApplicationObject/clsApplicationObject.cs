@@ -3741,7 +3741,7 @@ namespace ZALDETIA.ApplicationObject
             {
                 message = ApplicationObjectResources.Strings.LineIsPastLRDChangesWillNotBeSaved;
             }
-            else if (!this.User.Manufacturer && Quote != null && Quote.Status == QuoteStatus.WaitForResponse)
+            else if (!this.User.Manufacturer && Quote != null && Quote.Status == QuoteStatus.Engineering)
             {
                 if (LI == null || !LI.SpecialOrderProcessComplete)
                 {
