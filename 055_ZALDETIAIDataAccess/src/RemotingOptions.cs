@@ -117,7 +117,7 @@ namespace ZALDETIA.IDataAccess
         // Named by 009 (the quote lock checks of FormLISelect and FormSpecialOrderList).
         LOCKED_BY_3PP = 22, LOCKED_UPDATE_PENDING = 23,
         // Named by 009 (Form1).
-        CheckedOutByMe = 24, GeneralLockFailed, ProcessingControl, ProcessingControlEngineering, ReadOnly, UserOpened,
+        GeneralLockFailed = 25, ProcessingControl, ProcessingControlEngineering, ReadOnly, UserOpened,
         // appended for 078 MasterControlQoute (h078b)
         New = 30,
         // appended for 078 MasterControlQoute (h078b)

@@ -29,14 +29,11 @@ namespace ZALDETIA.CommonLibrary.Quotation
         CloseCoupling = 19,
         Pad = 20,
 		// Named by 009 (Form1).
-		ChangeOrder = 23, Complaint, ContractTemplate, LinearProduct, Parent = 28, PrimaryQuote, PurchaseOrder, Reorder, Service, Source, StdQuote,
+		ChangeOrder = 23, Complaint, LinearProduct = 26, Parent = 28, PrimaryQuote, PurchaseOrder, Reorder, Service, Source, StdQuote,
 		// appended for 078 MasterControlQoute (h078b)
 		CommercialCentralServiceChild = 35,
-		OrderService = 36,
 		ReturnService = 37,
 		SelectCareQuote = 38,
-		ServiceQuote = 39,
-		ServiceRepair = 40,
 		// Named by 070 (LineItemInfo).
 		OrderEntry = 41,
 		// Named by 059's window and door configurator (appended).

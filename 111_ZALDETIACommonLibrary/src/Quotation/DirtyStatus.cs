@@ -9,6 +9,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Light,
 		Heavy,
 		// Named by 009 (Form1).
-		ADDED = Heavy + 1, BackgroundClean, Certified, DATACHANGE, NeedsToCalculate, Off, Quote, QuoteSendAttempted, ReallyReallyDirty, Saved, SavedButUnordered
+		ADDED = Heavy + 1, BackgroundClean, Certified, DATACHANGE, NeedsToCalculate, Quote = 9, QuoteSendAttempted, ReallyReallyDirty, SavedButUnordered = 13
 	}
 }

@@ -60,7 +60,6 @@ namespace ZALDETIA.CommonLibrary.Quotation
         ScreenReleaseInProcess = 50,
         Sold = 51,
         TemplateOrOption = 52,
-        WaitForResponse = 53,
         Active = 54,
         ReturnEntered = 55,
         AcceptedByBuilder = 56,
@@ -93,7 +92,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         PendingApproval = 75,
         ReadyForOrdering = 76,
         // Named by 152's helpers (ZALDETIA.HelperClasses).
-        Accept = 77, Ack, Arriving, Backordered, BrowserEditingIncomplete, Certify, Commit, Contract, CreditApproval, CustomPrepaymentOrder, CustomQuoteStatus1, DesktopSim, DesktopTouchscreen, Engineer, Hold, Imported, IsOrderTaken, IsVoid, Job, LPOrderHeld, O45WASDelayed, O5WASEntered, OleQuoteOnly, OnCreditHold, PendingWorkflowCompletion, Production, Project, PurchaseOrder, QuoteAPIRejected, QuoteAcknowledged, QuoteInOrderWaitingAck, QuoteUpdatePending, QuoteVendorPricing, QuoteWaitingForEngineering, Retrieved, Service, ShipVerified, SpecialPending, Submitted, UpdatingInventory, WebService, Worksheet, api, archive, customerOrderPortal, desktop, quoteOpen, quoteOrdered, quotePriced, quoteWholesale, recovery, serviceOrder,
+        Accept = 77, Ack, Arriving, Backordered, BrowserEditingIncomplete, Certify, Commit, Contract, CreditApproval, CustomQuoteStatus1 = 87, DesktopSim, DesktopTouchscreen, Engineer, Hold, Imported, IsOrderTaken, IsVoid, Job, LPOrderHeld, O45WASDelayed, O5WASEntered, Production = 102, Project, PurchaseOrder, QuoteAPIRejected, QuoteAcknowledged, QuoteVendorPricing = 109, Retrieved = 111, Service, ShipVerified, SpecialPending, Submitted, WebService = 117, Worksheet, api, archive, customerOrderPortal, desktop, quoteWholesale = 126, recovery, serviceOrder,
         // Named by 078 (CenterpointQuoteControls).
         Approved = 129, ApprovalRequested, Development, TransferredToJetQ, BackOrder = Backordered,
 	    // Members the business logic names (appended).
@@ -139,27 +138,20 @@ namespace ZALDETIA.CommonLibrary.Quotation
 	    SpecialOrder = 172,
 	    // Named by 009 (the project tree/grid and Form1): two statuses under their names there, then new ones.
 	    QuoteArchived = Archived, QuoteSpecialOrder = SpecialOrder,
-	    RubberStampNotYetProcessed = 173, Prospect, PendingOrderUploadError, WaitingForSpecialOrder, ReadyToCreateWebOrderJD, PendingScratchError, PendingOrderWithErrors, PendingOrderProcessing, Bid, QuoteOnHold, PendingOrderSubmission, PendingOrderConfirmation, Dirty, Waiting_On_Engineering, VerificationRequested, SPECIALORDERSENT, SENTTOADMIN, RECEIVEDFROMADMIN, PendingReverification, PendingOrderTransmission, OrderTransmitted, OrderProcessing, OrderPlaced, Memo, Executed, Credit,
+	    RubberStampNotYetProcessed = 173, Prospect, PendingOrderUploadError, WaitingForSpecialOrder, ReadyToCreateWebOrderJD, PendingScratchError, PendingOrderWithErrors, PendingOrderProcessing, Bid, QuoteOnHold, PendingOrderSubmission, PendingOrderConfirmation, Dirty, VerificationRequested = 187, SPECIALORDERSENT, SENTTOADMIN, RECEIVEDFROMADMIN, PendingReverification, PendingOrderTransmission, OrderTransmitted, OrderProcessing, OrderPlaced, Memo, Executed, Credit,
 		// Named by 154 (UpdatePK).
 		Pending = PENDING, Proposal = Credit + 1, ReorderPO, UpdateInProcess,
 		// Named by 109 (TrackingShared's sales order display).
 		PO_RECEIVED,
 		// Named by 123 (BaseQuoteHeader).
-		AccessKeyCreated = 203, ApprovalCreated, CommitRequest, Copy, Created, CreatedViaParadigm, Credit_Hold, CustomerWaiting, DealerApproved, DealerWaiting, ExternalDealerWaiting, ExternalPreview, ExternalQuote, FInv, Imported_ZALDETIACenterPoint_Net, Imported_ZALDETIACenterPoint_Net_Accepted, OnLinePreView, OnLinePreViewCreation, OrderedSumbitted, OrderedUnsubmitted, Orphaned, PossibleChanges, Purged, ReOrder, ReadyForReview, ResendQuote, Uncertified, Voided, VoidedStruckOff,
-        // Named by 009 (WeltaRia.ClientApplication).
-        QuoteOrdered = quoteOrdered,
+		AccessKeyCreated = 203, ApprovalCreated, CommitRequest, Copy, Created, CreatedViaParadigm, CustomerWaiting = 210, DealerApproved, DealerWaiting, ExternalDealerWaiting, ExternalPreview, ExternalQuote, Imported_ZALDETIACenterPoint_Net = 217, Imported_ZALDETIACenterPoint_Net_Accepted, OnLinePreView, OnLinePreViewCreation, OrderedUnsubmitted = 222, Orphaned, PossibleChanges, Purged, ReOrder, ReadyForReview, ResendQuote, Uncertified, Voided, VoidedStruckOff,
         // Named by 009 (Form1).
-        NEW_QUOTE = NewQuote, OPEN = Open, SPECIAL_ORDER = SpecialOrder, OrderUnsubmitted = OrderedUnsubmitted, qsArchived = Archived, qsContract = Contract, qsOrderSubmitted = OrderSubmitted, qsPendingPO = POPending, qsQuote = Quote, qsReOrder = ReOrder, AsObtained = VoidedStruckOff + 1, AutoQuote, ChangeOrder, ChangedInPostconfiguration, CheckedOut, Contracting, ENG_PENDING, Live, NewUnordered, OrderDeleted, Packaged, PendingEngineeringApproval, PendingPriced, Priced, QuoteInEdit, QuoteQueuedForOrder, Source, SpecialOrderEngineerFinalApproval, SubmittedForOrder, qsDraft, qsOrderApproval, qsOrderDraft, qsPOStarted, qsPartialShipped,
-        // Named by 009 (WeltaRia.ClientApplication).
-        IsTemplate = 521,
+        NEW_QUOTE = NewQuote, OPEN = Open, SPECIAL_ORDER = SpecialOrder, OrderUnsubmitted = OrderedUnsubmitted, qsArchived = Archived, qsContract = Contract, qsOrderSubmitted = OrderSubmitted, qsPendingPO = POPending, qsReOrder = ReOrder, AsObtained = VoidedStruckOff + 1, AutoQuote, ChangeOrder, ChangedInPostconfiguration, CheckedOut, Contracting, Live = 239, NewUnordered, OrderDeleted, Packaged, PendingPriced = 244, Priced, QuoteInEdit, QuoteQueuedForOrder, Source, SpecialOrderEngineerFinalApproval, SubmittedForOrder, qsDraft, qsOrderApproval, qsOrderDraft, qsPOStarted, qsPartialShipped,
         // Named by 009 (Form1): a status of its own beside PendingOrder (Form1.24 switches on both).
-        pendingOrder,
-        EngineeringWait,
-        InProgress,
+        pendingOrder = 522,
+        InProgress = 524,
         // Named by 006 (special order screens: direct entry while the ordered quote is in engineering).
         EngineeringOnOrder,
-        // Named by 078 (MasterControl: a quote made from a template).
-        ConfiguredUsingTemplate,
         // appended for 078 MasterControlQoute (h078b)
         CounterSign = 527,
         Drop_Ship_Order = 528,
