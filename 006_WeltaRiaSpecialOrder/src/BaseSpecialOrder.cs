@@ -1653,7 +1653,7 @@ namespace WeltaRia.SpecialOrder
                     //If close on final or 
                     if (m_oCurrentStep.FinalStep || m_oCurrentTask.ChildLinks.Count == 0 || CancelFinal || (m_oLI.SpecialOrderUnit == false))
                     {
-                        m_oAppObject.RemoteDataAccessSQL.UpdateQuoteStatus(m_gQuoteID, QuoteStatus.Active);
+                        m_oAppObject.RemoteDataAccessSQL.UpdateQuoteStatus(m_gQuoteID, QuoteStatus.None);
 
                     }
                     else
@@ -1872,7 +1872,7 @@ namespace WeltaRia.SpecialOrder
                     //If close on final or 
                     if (m_oCurrentStepDynamic.FinalStep || CancelFinal || (m_oLI.SpecialOrderUnit == false) || m_oLI.SpecialOrderApproval)
                     {
-                        m_oAppObject.RemoteDataAccessSQL.UpdateQuoteStatus(m_gQuoteID, QuoteStatus.Active);
+                        m_oAppObject.RemoteDataAccessSQL.UpdateQuoteStatus(m_gQuoteID, QuoteStatus.None);
                         if (m_oCurrentStepDynamic.FinalStep && !m_bEnableCustomProcessWF)
                             m_oLI.SpecialOrderEmailSent = DateTime.MinValue;
                     }

@@ -195,9 +195,9 @@ namespace WeltaRia
 			switch (QuoteStatus)
 			{
 				#region Active (4 combinations)
-				// Active shares its branch with default, so any status not listed below is drawn
+				// The open status (None), shown as Active, shares its branch with default, so any status not listed below is drawn
 				// like an Active quote rather than returning -1.
-				case QuoteStatus.Active:
+				case QuoteStatus.None:
 				default:
 					if (isError)
 					{
@@ -338,7 +338,7 @@ namespace WeltaRia
 						// Contracted, Booked and PendingBooked quotes with errors reuse the
 						// Active images, so dirty and flag state still pick among the four error
 						// variants.
-						goto case QuoteStatus.Active;
+						goto case QuoteStatus.None;
 					}
 					else
 					{
@@ -348,7 +348,7 @@ namespace WeltaRia
 				case QuoteStatus.Booked:
 					if (isError)
 					{
-						goto case QuoteStatus.Active;
+						goto case QuoteStatus.None;
 					}
 					else
 					{
@@ -367,7 +367,7 @@ namespace WeltaRia
 				case QuoteStatus.PendingBooked:
 					if (isError)
 					{
-						goto case QuoteStatus.Active;
+						goto case QuoteStatus.None;
 					}
 					else
 					{
@@ -494,7 +494,7 @@ namespace WeltaRia
 						}
 						else
 							sb.AppendFormat("{0}: {1}", GetTTDisplayNameOverride("Status", item),
-								quoteNodeData.Status == QuoteStatus.Active ? "Active" : quoteNodeData.Status.ToString());
+								quoteNodeData.Status == QuoteStatus.None ? "Active" : quoteNodeData.Status.ToString());
 					}
 					else if (item.StartsWith("CreationDate"))
 					{

@@ -205,10 +205,10 @@ namespace WeltaRia
                 currentQuote.oCurrentOpenQuote = quote;
             }
 
-            // The sync only applies to an open-on-screen warranty quote that has already left Open
+            // The sync only applies to an open-on-screen warranty quote that has already left the open
             // status. All other quotes are left as they are.
             if (bQuoteIsCurrent &&
-                quote.Status != QuoteStatus.Open &&
+                quote.Status != QuoteStatus.None &&
                 QuoteHelper.QuoteIsWarrantyOrder(quote))
 
             {

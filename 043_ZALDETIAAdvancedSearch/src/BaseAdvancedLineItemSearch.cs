@@ -253,9 +253,9 @@ namespace ZALDETIA.AdvancedSearch
 								sSearchClause += " OR " + oSearchField.Table + ".WorkflowQueueStatus > 0) " ;
 
 							}
-							else if (intData == (int)QuoteStatus.QuoteStatusNotYetOrdered)
+							else if (intData == (int)QuoteStatus.None)
 							{
-								sSearchClause = "("  + oSearchField.Table + "." + oSearchField.FieldName + " = " + ((int)QuoteStatus.QuoteStatusNotYetOrdered).ToString() ;
+								sSearchClause = "("  + oSearchField.Table + "." + oSearchField.FieldName + " = " + ((int)QuoteStatus.None).ToString() ;
 								sSearchClause += " AND (" + oSearchField.Table + ".WorkflowQueueStatus = 0 OR " + oSearchField.Table + ".WorkflowQueueStatus IS NULL))" ;
 							}
 							else

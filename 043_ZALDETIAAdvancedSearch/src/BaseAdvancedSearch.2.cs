@@ -531,7 +531,7 @@ namespace ZALDETIA.AdvancedSearch
                 }
                 else if (iStatus == 0 && searchParams.ShowWorkflowQuotesAsOrdered) // Open && can see workflows
                 {
-                    searchParams.WhereClauses.Add("(" + archiveTable + ".Status = " + ((int)QuoteStatus.Open).ToString() + " AND (" + archiveTable + ".WorkflowQueueStatus = 0 OR " + archiveTable + ".WorkflowQueueStatus IS NULL))");
+                    searchParams.WhereClauses.Add("(" + archiveTable + ".Status = " + ((int)QuoteStatus.None).ToString() + " AND (" + archiveTable + ".WorkflowQueueStatus = 0 OR " + archiveTable + ".WorkflowQueueStatus IS NULL))");
                 }
                 else
                 {

@@ -236,9 +236,9 @@ namespace ZALDETIA.AdvancedSearch
                         {
                             fields.Add(new Field("Status", ZALDETIA.CommonLibrary.Quotation.QuoteStatus.bQSInProgress.ToString()));
                         }
-                        else if (oResult.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.bQSEstimate)
+                        else if (oResult.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.None)
                         {
-                            // The estimate status is shown under the label "Active" instead of its
+                            // The open status (None) is shown under the label "Active" instead of its
                             // enum name.
                             fields.Add(new Field("Status", "Active"));
                         }

@@ -170,11 +170,11 @@ namespace ZALDETIA.AdvancedSearch
 							}
 							else
 							{
-								// With "OrderStartWorkflow" security, an Order or Quote search
+								// With "OrderStartWorkflow" security, an Order or open quote (None) search
 								// takes the workflow-queue restriction further down instead of the
 								// aggregate-status handling. The break leaves iManufacturingStatus
 								// at -1.
-								if(iStatus == (int)QuoteStatus.Ordered || iStatus == (int)QuoteStatus.Quote)
+								if(iStatus == (int)QuoteStatus.Ordered || iStatus == (int)QuoteStatus.None)
 								{
 									if(User.UserSecurityParser.ValidateSecurity(m_sUserSecurity, "OrderStartWorkflow"))
 									{
@@ -626,7 +626,7 @@ namespace ZALDETIA.AdvancedSearch
 			if(iStatus > -1)
 			{
 				// With the workflow right, an Order search rejects documents that are not
-				// themselves orders and have no workflow queue status. A Quote search rejects
+				// themselves orders and have no workflow queue status. An open quote search rejects
 				// anything that has a workflow queue status. Both cases still need the exact
 				// status check that follows.
 				if(bFilterActiveQuotes)
@@ -640,7 +640,7 @@ namespace ZALDETIA.AdvancedSearch
 					{
 						return false;
 					}
-					else if(iStatus == (int)QuoteStatus.Quote && workflowQueueStatus > (int)QueuedOrderStatus.None)
+					else if(iStatus == (int)QuoteStatus.None && workflowQueueStatus > (int)QueuedOrderStatus.None)
 					{
 						return false;
 					}

@@ -1709,9 +1709,9 @@ namespace WeltaRia
         {
             if (m_oQuote != null)
             {
-                // Stored numbers may be edited only while the quote is New or Open, or never with
+                // Stored numbers may be edited only while the quote is open (None), or never with
                 // no quote.
-                if (m_oQuote.Status == QuoteStatus.New || m_oQuote.Status == QuoteStatus.Open)
+                if (m_oQuote.Status == QuoteStatus.None)
                 {
                     maskEditControlAccountNumber.EditButtonEnabled = true;
                     maskEditControlAuthNumber.EditButtonEnabled = true;
@@ -2245,10 +2245,10 @@ namespace WeltaRia
 				this.txtPayTerms.Text = PaymentTermName;
                 EnableDisableNumbers();
                 // Leaving finance terms erases stored account and authorization numbers, both on
-                // screen and on the quote. This happens only for New or Ordered quotes.
+                // screen and on the quote. This happens only for open (None) or Ordered quotes.
                 if (txtPayTerms.Text.Trim().ToLower() != "finance" && (m_oQuote.PaymentInformation != null))
                 {
-                    if (m_oQuote.Status == QuoteStatus.New || m_oQuote.Status == QuoteStatus.Ordered)
+                    if (m_oQuote.Status == QuoteStatus.None || m_oQuote.Status == QuoteStatus.Ordered)
                     {
                         maskEditControlAccountNumber.Number = "";
                         maskEditControlAuthNumber.Number = "";

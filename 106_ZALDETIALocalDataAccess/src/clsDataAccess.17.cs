@@ -16,8 +16,8 @@ namespace ZALDETIA.LocalDataAccess
         #region [Quote Methods]
 
         /// <summary>
-        /// Fills the ref outputs from the single matching Quotes row. Status is preset to Open, so
-        /// it stays Open if no row matches. The other outputs keep the caller's values whenever the
+        /// Fills the ref outputs from the single matching Quotes row. Status is preset to None (open), so
+        /// it stays open if no row matches. The other outputs keep the caller's values whenever the
         /// row is missing or the column is NULL.
         /// </summary>
         public void GetQuoteDataForSingleQuote(Guid quoteID, ref string QuoteName, ref string ProjectName, ref QuoteStatus status, ref QuoteLocations location,
@@ -35,7 +35,7 @@ namespace ZALDETIA.LocalDataAccess
 
                 IDataReader dr;
 
-                status = QuoteStatus.Open;
+                status = QuoteStatus.None;
 
                 dr = cmd.ExecuteReader();
                 while (dr.Read())

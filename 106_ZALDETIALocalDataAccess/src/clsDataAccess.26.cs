@@ -700,8 +700,8 @@ namespace ZALDETIA.LocalDataAccess
         {
             ZALDETIA.CommonLibrary.Quotation.clsQuotation oQuote = LoadQuote(QuoteID, false);
             oQuote.Status = qs;
-            // Returning to Estimate clears the contract and book dates to DateTime.MinValue.
-            if (qs == QuoteStatus.Estimate)
+            // Returning to open (None) clears the contract and book dates to DateTime.MinValue.
+            if (qs == QuoteStatus.None)
             {
                 oQuote.ContractDate = DateTime.MinValue;
                 oQuote.BookDate = DateTime.MinValue;

@@ -442,7 +442,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
                             ret = new QuoteLimitedInfo();
                             // This default is always overwritten further down by the Status
                             // column.
-                            ret.Status = (ZALDETIA.CommonLibrary.Quotation.QuoteStatus)((int)ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Active);
+                            ret.Status = (ZALDETIA.CommonLibrary.Quotation.QuoteStatus)((int)ZALDETIA.CommonLibrary.Quotation.QuoteStatus.None);
                             ret.QuoteID = (Guid)dr["QuoteID"];
 
                             if (dr["QuoteName"] != DBNull.Value)

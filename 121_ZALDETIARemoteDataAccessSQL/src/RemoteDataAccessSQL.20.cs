@@ -631,7 +631,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
             this.m_oRetry.ExecuteWithRetry(delegate(SqlConnection conn, SqlTransaction trans)
             {
                 string sqlTmp;
-                if (qs == Quotation.QuoteStatus.Open)
+                if (qs == Quotation.QuoteStatus.None)
                     sqlTmp = "UPDATE Quotes SET Status = @Status, ContractDate = NULL, BookDate = NULL WHERE QuoteID = @QuoteID";
                 else
                     sqlTmp = "UPDATE Quotes SET Status = @Status WHERE QuoteID = @QuoteID";

@@ -239,7 +239,7 @@ namespace WeltaRia
             bLoading = true;
             // Resetting under bLoading clears the form without raising dirty events for the closed
             // quote.
-            LoadDefaults(CommonLibrary.Quotation.QuoteStatus.New);
+            LoadDefaults(CommonLibrary.Quotation.QuoteStatus.None);
             bLoading = false;
         }
 

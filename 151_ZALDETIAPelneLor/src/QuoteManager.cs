@@ -107,7 +107,7 @@ namespace ZALDETIA.PelneLor
 				{
 					// The sold order goes back to a new quote only after the message is shown, so the
 					// user reads the download advice before the status changes.
-					dataAccess.UpdateQuoteStatus(quote.QuotationID, QuoteStatus.NewQuote);
+					dataAccess.UpdateQuoteStatus(quote.QuotationID, QuoteStatus.None);
 				}
 
 				//Empty the output error list

@@ -124,7 +124,7 @@ namespace ZALDETIA.CenterpointUI
                 string quoteProjectName = "";
                 int numberOfDrops = 0;
                 int numberOfDeliveredDrops = 0;
-                ZALDETIA.CommonLibrary.Quotation.QuoteStatus quoteStatus = ZALDETIA.CommonLibrary.Quotation.QuoteStatus.Open;
+                ZALDETIA.CommonLibrary.Quotation.QuoteStatus quoteStatus = ZALDETIA.CommonLibrary.Quotation.QuoteStatus.None;
                 ZALDETIA.CommonLibrary.Quotation.QuoteLocations quoteLocationsCreatedAt = default(ZALDETIA.CommonLibrary.Quotation.QuoteLocations);
                 string strQuoteNumber = "";
                 ZALDETIA.CommonLibrary.Quotation.QuoteErrors quoteErrors = default(ZALDETIA.CommonLibrary.Quotation.QuoteErrors);

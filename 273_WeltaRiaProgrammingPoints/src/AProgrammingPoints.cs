@@ -4709,7 +4709,7 @@ namespace WeltaRia.ProgrammingPoints
 				// Show BuyF status
 				results.QuoteStatus = QuoteStatus.Ordered.ToString();
 			}
-			else if (param.Quote.Status == QuoteStatus.Active)
+			else if (param.Quote.Status == QuoteStatus.None)
 			{
 				results.QuoteStatus = CommonLibraryResources.Strings.ActiveQuoteStatusName;
 			}

@@ -33,19 +33,19 @@ namespace Suite.Tests
             data.Verify(d => d.LoadQuote(It.IsAny<Guid>()), Times.Never());
         }
 
-        // An output error that forces a reset sends a sold order back to a new quote; the errors are cleared either way.
+        // An output error that forces a reset sends a sold order back to an open quote (None); the errors are cleared either way.
         [Fact]
         public void HandleOutputErrorsAfterSave_ResetsOnlyASoldOrder_AndClearsTheErrors()
         {
             var data = new Mock<IDataAccess>();
             data.Setup(d => d.OutputErrors).Returns(new OutputErrorList { new OutputError() });
             var sold = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.Ordered };
-            var open = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.NewQuote };
+            var open = new clsQuotation { QuotationID = Guid.NewGuid(), Status = QuoteStatus.None };
 
             QuoteManager.HandleOutputErrorsAfterSave(sold, data.Object, true);
             QuoteManager.HandleOutputErrorsAfterSave(open, data.Object, true);
 
-            data.Verify(d => d.UpdateQuoteStatus(sold.QuotationID, QuoteStatus.NewQuote), Times.Once());
+            data.Verify(d => d.UpdateQuoteStatus(sold.QuotationID, QuoteStatus.None), Times.Once());
             data.Verify(d => d.UpdateQuoteStatus(open.QuotationID, It.IsAny<QuoteStatus>()), Times.Never());
             data.Verify(d => d.ClearOutputErrors(), Times.Exactly(2));
         }

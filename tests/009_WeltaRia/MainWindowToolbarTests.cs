@@ -145,6 +145,30 @@ namespace Suite.Tests
             }
         }
 
+        // The project list's Remove certification, answered Yes, makes a dealer's certified quote open again (None) in the
+        // local data, so that it can be certified again.
+        [Fact]
+        public void RemoveCertification_MakesADealersCertifiedQuoteOpenAgain()
+        {
+            clsApplicationObject app;
+            Guid clientID;
+            using (WeltaRia.ClientApplication.Form1 form = MainWindow(out app, out clientID))
+            {
+                clsQuotation quote = Save(app, clientID, "Q-5", ChildQuoteTypes.None, QuoteStatus.Certified);
+                form.Show();
+                var dialogs = new Timer { Interval = 100 };
+                dialogs.Tick += delegate
+                {
+                    foreach (ZALDETIAMessageBox box in Application.OpenForms.OfType<ZALDETIAMessageBox>().ToArray())
+                        box.DialogResult = DialogResult.Yes;
+                };
+                dialogs.Start();
+                form.RemoveCertify(quote.QuotationID);
+                dialogs.Stop();
+                Assert.Equal(QuoteStatus.None, app.LocalDataAccess.LoadQuote(quote.QuotationID, false).Status);
+            }
+        }
+
         // "View Retail Quotes with errors" above the project list shows the user's quotes with errors (the main window's
         // ViewQuoteErrors, which also shows them when the window is first shown); once shown, the main window no longer
         // stays on top, so the dialogs it opens show above it.

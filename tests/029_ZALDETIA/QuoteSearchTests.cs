@@ -28,8 +28,8 @@ namespace Suite.Tests
             }
         }
 
-        // Search > Find quote as the project list opens it for a dealer, on the local data holding two quotes (Q-1001
-        // made on 5 March 2020, Q-1002 on 10 June 2021): the test works its criteria (the search's property control) and
+        // Search > Find quote as the project list opens it for a dealer, on the local data holding two quotes (Q-1001,
+        // open, made on 5 March 2020, Q-1002, ordered, on 10 June 2021): the test works its criteria (the search's property control) and
         // clicks Find.
         static ListViewItem[] FindQuote(Action<QuoteSearch, PropControl, List<Field>> criteria)
         {
@@ -48,8 +48,8 @@ namespace Suite.Tests
             PersonalInfoTag tag;
             tag.gUserID = userID;
             tag.gMachineID = app.User.MachineID;
-            foreach (var quote in new[] { Tuple.Create("Q-1001", new DateTime(2020, 3, 5)), Tuple.Create("Q-1002", new DateTime(2021, 6, 10)) })
-                Assert.True(sqo.SaveQuote(new clsQuotation(tag) { QuoteNumber = quote.Item1, QuotationName = "Kitchen " + quote.Item1, ProjectName = "Smith", ClientID = clientID, CreationDate = quote.Item2 }, true, true));
+            foreach (var quote in new[] { Tuple.Create("Q-1001", new DateTime(2020, 3, 5), QuoteStatus.None), Tuple.Create("Q-1002", new DateTime(2021, 6, 10), QuoteStatus.Ordered) })
+                Assert.True(sqo.SaveQuote(new clsQuotation(tag) { QuoteNumber = quote.Item1, QuotationName = "Kitchen " + quote.Item1, ProjectName = "Smith", ClientID = clientID, CreationDate = quote.Item2, Status = quote.Item3 }, true, true));
 
             using (var form = new FormQuoteSearch(app.DataAccess, app, false, true, true, true, false, false, false))
             {
@@ -90,6 +90,18 @@ namespace Suite.Tests
                 search.Controls.Find("butNew", true).OfType<Button>().Single().PerformClick();
                 Assert.True(criteria.SelectControl(Row(fields, "QuoteNumber")));
                 criteria.ActiveComboBox.Text = "Q-1001";
+            }));
+            Assert.Contains("Q-1001", found.SubItems.Cast<ListViewItem.ListViewSubItem>().Select(i => i.Text));
+        }
+
+        // The status row's "Active" entry stands for the open quote (None): it finds the open quote and not the ordered one.
+        [Fact]
+        public void FindQuote_TheActiveStatus_FindsTheOpenQuoteAndNotTheOrderedOne()
+        {
+            ListViewItem found = Assert.Single(FindQuote((search, criteria, fields) =>
+            {
+                Assert.True(criteria.SelectControl(Row(fields, "Status")));
+                criteria.ActiveComboBox.Text = CommonLibraryResources.Strings.ActiveQuoteStatusName;
             }));
             Assert.Contains("Q-1001", found.SubItems.Cast<ListViewItem.ListViewSubItem>().Select(i => i.Text));
         }

@@ -87,7 +87,7 @@ namespace WeltaRia.ClientApplication
                 // A held order being restarted is turned back into a new quote with its holds,
                 // verification status, workflow queue status and workflow info cleared, so it
                 // re-enters the order process from the start.
-                Quote.Status = QuoteStatus.NEW_QUOTE;
+                Quote.Status = QuoteStatus.None;
                 Quote.RemoveOrderHolds = true;
                 Quote.QuoteVerificationStatus = QuoteVerificationStatuses.VVACTION_NONE;
                 Quote.WorkflowQueueQuoteStatus = 0;
@@ -241,7 +241,7 @@ namespace WeltaRia.ClientApplication
                             //set it back to quote from format
                             if (Quote.Status == QuoteStatus.Engineering && ! SpecialOrderHelper.QuoteHasEngineering(Quote))
                             {
-                                Quote.Status = QuoteStatus.NEW_QUOTE;
+                                Quote.Status = QuoteStatus.None;
                             }
 
                             //Save the current quote and ensure that the dirty status is updated if successful

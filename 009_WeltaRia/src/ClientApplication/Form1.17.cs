@@ -441,7 +441,7 @@ namespace WeltaRia.ClientApplication
         private bool Current_WarnPrintQuote()
         {
             if (m_oQuoteControl.CurrentQuote != null && 
-                m_oQuoteControl.CurrentQuote.Status == QuoteStatus.Open &&
+                m_oQuoteControl.CurrentQuote.Status == QuoteStatus.None &&
                 AppObject.AppConfig.ShowUpdateAllLineItemsButton)
             {
                 DialogResult result;

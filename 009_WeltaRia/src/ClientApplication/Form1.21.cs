@@ -435,13 +435,13 @@ namespace WeltaRia.ClientApplication
 						{
 							try
 							{
-								// The status becomes Active only after the line items update
+								// The status becomes open (None) only after the line items update
 								// successfully. After that, the last-update time, the download
 								// message and the header change are posted, so other clients pick
 								// up the change.
 								if (this.OnUpdateLineItems(gQuoteID))
 								{
-									AppObject.RemoteDataAccessSQL.UpdateQuoteStatus(gQuoteID, QuoteStatus.Active);
+									AppObject.RemoteDataAccessSQL.UpdateQuoteStatus(gQuoteID, QuoteStatus.None);
 									AppObject.RemoteDataAccessSQL.SetLastUpdateTime(gQuoteID, AppObject.RemoteDataAccessSQL.GetServerTime(), "OnRevertToActiveClicked");
 									AppObject.RemoteDataAccessSQL.PostDownloadQuoteMessage(gQuoteID);
 									AppObject.RemoteDataAccessSQL.UpdateLastQuoteHeaderChange(gQuoteID);
@@ -466,7 +466,7 @@ namespace WeltaRia.ClientApplication
 					{
 						if(this.OnUpdateLineItems(gQuoteID))
 						{
-							AppObject.DataAccess.UpdateQuoteStatus(gQuoteID, QuoteStatus.Active);	
+							AppObject.DataAccess.UpdateQuoteStatus(gQuoteID, QuoteStatus.None);	
 							// On the local path, the quote is marked as changed and then reloaded
 							// and saved. This stamps LastQuoteHeaderChange with local time.
 							AppObject.LocalDataAccess.UpdateQuoteDirtyBit(gQuoteID, LocalQuoteDirtyBit.QuoteHeaderChangedOnServer);

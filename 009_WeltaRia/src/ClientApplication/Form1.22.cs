@@ -776,7 +776,7 @@ namespace WeltaRia.ClientApplication
                 // Update checks run only for open quotes, quotes changed in postconfiguration, and
                 // certified quotes when the configuration allows certified quotes to update
                 // automatically.
-                if (oQuote.Status == QuoteStatus.OPEN ||
+                if (oQuote.Status == QuoteStatus.None ||
                     (oQuote.Status == QuoteStatus.Certified && AppObject.AppConfig.CertifiedQuotesCanAutoUpdatePK) ||
                     oQuote.Status == QuoteStatus.ChangedInPostconfiguration)
                 {

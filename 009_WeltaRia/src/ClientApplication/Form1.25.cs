@@ -629,7 +629,7 @@ namespace WeltaRia.ClientApplication{
                         // is released.
                         if (AppObject.RemoteDataAccessSQL.LockQuoteExclusive(gQuoteID, AppObject.User.UserID))
                         {
-                            AppObject.RemoteDataAccessSQL.UpdateQuoteStatus(gQuoteID, QuoteStatus.Open);
+                            AppObject.RemoteDataAccessSQL.UpdateQuoteStatus(gQuoteID, QuoteStatus.None);
                             // Server time is used rather than local time, so the last-update stamp
                             // is consistent across machines.
                             AppObject.RemoteDataAccessSQL.SetLastUpdateTime(gQuoteID, AppObject.RemoteDataAccessSQL.GetServerTime(), "RemoveCertify");
@@ -645,7 +645,7 @@ namespace WeltaRia.ClientApplication{
                     {
                         // Non-manufacturers change the local copy and flag it Updated, so the
                         // change is marked to go up later.
-                        AppObject.DataAccess.UpdateQuoteStatus(gQuoteID, QuoteStatus.Open);
+                        AppObject.DataAccess.UpdateQuoteStatus(gQuoteID, QuoteStatus.None);
                         AppObject.LocalDataAccess.UpdateQuoteDirtyBit(gQuoteID, LocalQuoteDirtyBit.Updated);
                     }
                     projectControl1.UpdateQuote(gQuoteID);

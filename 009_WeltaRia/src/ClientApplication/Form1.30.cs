@@ -780,9 +780,9 @@ namespace WeltaRia.ClientApplication
                 // take out the static image bitmaps and save the memory
                 if (AppObject.AppConfig.SaveLineItemImage)
                 {
-                    // Images are re-rendered only for new unordered quotes. For any other status
+                    // Images are re-rendered only for open quotes (None). For any other status
                     // they are removed.
-                    if (currentQuote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.NewUnordered)
+                    if (currentQuote.Status == ZALDETIA.CommonLibrary.Quotation.QuoteStatus.None)
                     {
                         // With no application preferences the images are drawn at 0 PPI.
                         int iImagePPI = 0;

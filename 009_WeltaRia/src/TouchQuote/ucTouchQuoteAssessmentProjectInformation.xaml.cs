@@ -204,7 +204,7 @@ namespace WeltaRia.TouchQuote
                 m_oProject = new clsQuotation();
                 m_oProject.QuotationID = Guid.NewGuid();
                 m_oProject.ClientID = m_oAppObject.User.ClientDefaultID;
-                m_oProject.Status = QuoteStatus.Open;
+                m_oProject.Status = QuoteStatus.None;
                 m_oProject.TouchQuote.QuoteType = TabletQuoteType.SiteMeasurement;
 
                 // The new client gets its own ID, separate from the quotation ID and from the

@@ -1572,12 +1572,12 @@ namespace ZALDETIA.GeneralUI
 				case "Status":
 					//Status
 					int status = -1;
-					// The "active" entry maps to the OnSearch status. Any text matching no status
+					// The "active" entry maps to the open status (None). Any text matching no status
 					// name, including the blank choice, leaves -1. For example, a blank pick
 					// stores "-1".
 					if (answer == CommonLibraryResources.Strings.ActiveQuoteStatusName)
 					{
-						status = (int)CommonLibrary.Quotation.QuoteStatus.OnSearch;
+						status = (int)CommonLibrary.Quotation.QuoteStatus.None;
 					}
 					else
 					{

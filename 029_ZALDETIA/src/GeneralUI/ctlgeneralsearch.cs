@@ -293,7 +293,7 @@ namespace ZALDETIA.GeneralUI
                         // display order.
                         if (m_oAppObject.User.ValidateSecurity("ElvovioQuoteStatusValues"))
                         {
-                            cboStatus.Items.Add(new DictionaryEntry((int)QuoteStatus.Active, CommonLibraryResources.Strings.ActiveQuoteStatusName));
+                            cboStatus.Items.Add(new DictionaryEntry((int)QuoteStatus.None, CommonLibraryResources.Strings.ActiveQuoteStatusName));
                             cboStatus.Items.Add(new DictionaryEntry((int)QuoteStatus.OrderConfirmationRejected, EnumUIStaticLibrary.GetLocalizedName(QuoteStatus.OrderConfirmationRejected, CommonLibraryResources.Strings.ResourceManager)));
                             cboStatus.Items.Add(new DictionaryEntry((int)QuoteStatus.OrderConfirmed, EnumUIStaticLibrary.GetLocalizedName(QuoteStatus.OrderConfirmed, CommonLibraryResources.Strings.ResourceManager)));
                             cboStatus.Items.Add(new DictionaryEntry((int)QuoteStatus.OrderAcknowledged, EnumUIStaticLibrary.GetLocalizedName(QuoteStatus.OrderAcknowledged, CommonLibraryResources.Strings.ResourceManager)));
@@ -309,7 +309,7 @@ namespace ZALDETIA.GeneralUI
                         }
                         else
                         {
-                            cboStatus.Items.Add(new DictionaryEntry((int)QuoteStatus.Active, CommonLibraryResources.Strings.ActiveQuoteStatusName));
+                            cboStatus.Items.Add(new DictionaryEntry((int)QuoteStatus.None, CommonLibraryResources.Strings.ActiveQuoteStatusName));
                             cboStatus.Items.Add(new DictionaryEntry((int)QuoteStatus.Quoted, EnumUIStaticLibrary.GetLocalizedName(QuoteStatus.Quoted, CommonLibraryResources.Strings.ResourceManager)));
                             cboStatus.Items.Add(new DictionaryEntry((int)QuoteStatus.OrderSubmitted, EnumUIStaticLibrary.GetLocalizedName(QuoteStatus.OrderSubmitted, CommonLibraryResources.Strings.ResourceManager)));
                             cboStatus.Items.Add(new DictionaryEntry((int)QuoteStatus.Ordered, EnumUIStaticLibrary.GetLocalizedName(QuoteStatus.Ordered, CommonLibraryResources.Strings.ResourceManager)));

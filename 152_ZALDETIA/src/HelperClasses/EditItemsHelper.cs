@@ -128,7 +128,7 @@ namespace ZALDETIA.HelperClasses
             return false;
 
          // Fix the LIM number
-         if (quote.Status == QuoteStatus.Open || quote.Status == QuoteStatus.Open)
+         if (quote.Status == QuoteStatus.None)
          {
             // we are in quote mode
             if (appObject.AppConfig.ResetNumberAfterDelete || (quote.FirstOrderDate == DateTime.MinValue && quote.Status != QuoteStatus.O45WASDelayed))
@@ -400,7 +400,7 @@ namespace ZALDETIA.HelperClasses
             }
 
             // has incremental order mode been turned on and we are in quote mode?
-            if (appObject.AppConfig.AllowIncrementalInsert && insert && quote.Status == QuoteStatus.Open)
+            if (appObject.AppConfig.AllowIncrementalInsert && insert && quote.Status == QuoteStatus.None)
             {
                // Only the first failure changes anything. Once insert is false, the remaining
                // items in the batch are appended instead of inserted.

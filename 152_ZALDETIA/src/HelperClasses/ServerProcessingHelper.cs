@@ -32,39 +32,38 @@ namespace ZALDETIA.HelperClasses
       xmlWriter.WriteString(QuoteID.ToString());
       xmlWriter.WriteEndElement();
       xmlWriter.WriteStartElement("status");
-      //if the status was preprocess need to set back to new
-      //if it was reorder need to set back to quote
+      //if the status was preprocess or reorder need to set back to open (None)
       switch (qs)
       {
         case QuoteStatus.InProcess:
-          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.New).ToString());
+          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.None).ToString());
           break;
 
         case QuoteStatus.Reordered:
-          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.Quote).ToString());
+          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.None).ToString());
           break;
 
         case QuoteStatus.PreProcess:
-          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.New).ToString());
+          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.None).ToString());
           break;
 
         case QuoteStatus.ReadyToPrint:
         case QuoteStatus.TransmissionPending:
-          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.New).ToString());
+          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.None).ToString());
           break;
 
         case QuoteStatus.ManualPending:
-          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.New).ToString());
+          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.None).ToString());
           break;
         case QuoteStatus.ReadyForFinalOrder:
-          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.Quote).ToString());
+          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.None).ToString());
           break;
         case QuoteStatus.POPending:
           xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.POPending).ToString());
           break;
 
         default:
-          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.New).ToString());
+          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.None).ToString());
           break;
       }
       xmlWriter.WriteEndElement();

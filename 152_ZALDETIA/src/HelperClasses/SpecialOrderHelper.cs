@@ -123,7 +123,7 @@ public class SpecialOrderHelper
         }
         else
         {
-            quote.Status = QuoteStatus.Open;
+            quote.Status = QuoteStatus.None;
         }
     }
 

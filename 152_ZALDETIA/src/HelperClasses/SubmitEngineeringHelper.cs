@@ -34,7 +34,7 @@ public class SubmitEngineeringHelper
             {
                 switch (quote.Status)
                 {
-                    case QuoteStatus.Open:
+                    case QuoteStatus.None:
                         retVal = HaveEngineerQuotes(quote);
                         break;
                     case QuoteStatus.Certified:

@@ -63,7 +63,7 @@ namespace ZALDETIA.PelneLor
 				{
 					// The status is reset after the message is shown, and even when the UI is
 					// suppressed.
-					dataAccess.UpdateQuoteStatus(quote.QuotationID, QuoteStatus.NewQuote);
+					dataAccess.UpdateQuoteStatus(quote.QuotationID, QuoteStatus.None);
 				}
 				// Errors are cleared so the next save does not report them again.
 				dataAccess.ClearOutputErrors();
