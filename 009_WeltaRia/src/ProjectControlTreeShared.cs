@@ -195,8 +195,8 @@ namespace WeltaRia
 			switch (QuoteStatus)
 			{
 				#region Active (4 combinations)
-				// The open status (None), shown as Active, shares its branch with default, so any status not listed below is drawn
-				// like an Active quote rather than returning -1.
+				// The open status (None), shown as Active, shares its branch with default, so any status
+				// not listed below is drawn like an Active quote rather than returning -1.
 				case QuoteStatus.None:
 				default:
 					if (isError)

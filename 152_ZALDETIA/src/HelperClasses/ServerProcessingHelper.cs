@@ -32,40 +32,8 @@ namespace ZALDETIA.HelperClasses
       xmlWriter.WriteString(QuoteID.ToString());
       xmlWriter.WriteEndElement();
       xmlWriter.WriteStartElement("status");
-      //if the status was preprocess or reorder need to set back to open (None)
-      switch (qs)
-      {
-        case QuoteStatus.InProcess:
-          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.None).ToString());
-          break;
-
-        case QuoteStatus.Reordered:
-          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.None).ToString());
-          break;
-
-        case QuoteStatus.PreProcess:
-          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.None).ToString());
-          break;
-
-        case QuoteStatus.ReadyToPrint:
-        case QuoteStatus.TransmissionPending:
-          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.None).ToString());
-          break;
-
-        case QuoteStatus.ManualPending:
-          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.None).ToString());
-          break;
-        case QuoteStatus.ReadyForFinalOrder:
-          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.None).ToString());
-          break;
-        case QuoteStatus.POPending:
-          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.POPending).ToString());
-          break;
-
-        default:
-          xmlWriter.WriteString(Convert.ToInt32(QuoteStatus.None).ToString());
-          break;
-      }
+      //a quote pending its PO stays so; any other status (preprocess, reorder ...) is set back to open (None)
+      xmlWriter.WriteString(Convert.ToInt32(qs == QuoteStatus.POPending ? QuoteStatus.POPending : QuoteStatus.None).ToString());
       xmlWriter.WriteEndElement();
       xmlWriter.WriteStartElement("errorstatus");
       // The enum values are written as their integer values.
