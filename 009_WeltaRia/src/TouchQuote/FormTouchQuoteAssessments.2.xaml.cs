@@ -250,7 +250,10 @@ namespace WeltaRia.TouchQuote
 					}
 				}
 			}
-
+			catch
+			{
+				oState.DownloadedSuccessfully = false;
+			}
 			finally
 			{
 				oState.IsFinished = true;
@@ -627,27 +630,28 @@ namespace WeltaRia.TouchQuote
 
 
 
-				if (!NewValue.HasValue)
+				Nullable<bool> bChildValue = NewValue;
+				if (!bChildValue.HasValue)
 				{
 
 					if (m_oCurrentlyDisplayingModalUserControls.Count > 0)
 					{
-						NewValue = m_oCurrentlyDisplayingModalUserControls[m_oCurrentlyDisplayingModalUserControls.Count - 1] == ParentElement;
+						bChildValue = m_oCurrentlyDisplayingModalUserControls[m_oCurrentlyDisplayingModalUserControls.Count - 1] == oChild;
 					}
 					else
 					{
-						NewValue = true;
+						bChildValue = true;
 					}
 				}
 
 
 
-				KeyboardNavigation.SetIsTabStop(oChild, NewValue.Value);
+				KeyboardNavigation.SetIsTabStop(oChild, bChildValue.Value);
 
 
 
 
-				SetIsTabStopRecursive(oChild, NewValue);
+				SetIsTabStopRecursive(oChild, bChildValue);
 
 			}
 		}
