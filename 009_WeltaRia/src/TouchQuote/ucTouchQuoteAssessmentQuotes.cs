@@ -277,12 +277,13 @@ namespace WeltaRia.TouchQuote
 			{
 				TouchQuoteQuoteTileViewModel vm = (TouchQuoteQuoteTileViewModel)qlB.DataContext;
 
-				// A null quote updates every tile, sets each one's Quote to null and clears its
+				// A null quote updates every tile, keeps each one's Quote and clears its
 				// starter flag.
 				if (quote == null || vm.Relationship.ChildID == quote.QuotationID)
 				{
 					// Update the reference
-					vm.Quote = quote;
+					if (quote != null)
+						vm.Quote = quote;
 
 					// The quote is no longer a starter quote
 					vm.IsStarterQuote = false;
