@@ -48,10 +48,7 @@ namespace ZALDETIA.CallOldParadigm
             Cursor.Current = Cursors.WaitCursor;
             if (ValidData(lineItemMaster))
             {
-                // Ticket #517595
-                // Remove all service lines before sending to configurator. No configurator likes having
-                // service lines in the LIM that it doesn't know about.
-                List<clsLineItem> removedServices = lineItemMaster.RemoveServiceLines();
+                List<clsLineItem> removedServices = null;
 
                 ConfiguratorStruct ConfigStruct =
                     ObtainConfiguratorStruct((oLDA ?? oDA).GetVersionInfo(lineItemMaster.ConfiguratorVersion), m_bUseLatestPK, lineItemMaster.ConfiguratorClass);
@@ -66,6 +63,11 @@ namespace ZALDETIA.CallOldParadigm
 
                 try
                 {
+                    // Ticket #517595
+                    // Remove all service lines before sending to configurator. No configurator likes having
+                    // service lines in the LIM that it doesn't know about.
+                    removedServices = lineItemMaster.RemoveServiceLines();
+
                     if (Configurator != null)
                     {
                         SetupConfigurator(Configurator, ConfigStruct, GetQuoteClientID(), false, true, true, false, lineItemMaster.UnitConfigLastModified, lineItemMaster.BrandID, lineItemMaster.IsDealerQuoteLine, oLocalDomain != null, null, lineItemMaster);
@@ -107,14 +109,14 @@ namespace ZALDETIA.CallOldParadigm
                 }
                 finally
                 {
+                    // Ticket #517595
+                    // Restore previously removed services
+                    lineItemMaster.RestoreServiceLines(removedServices);
+
                     // Runs even when the configurator throws, so an app domain it loaded is always
                     // released.
                     CleanupIfNeeded(ConfiguratorNoDomain, Configurator, oLocalDomain);
                 }
-
-                // Ticket #517595
-                // Restore previously removed services
-                lineItemMaster.RestoreServiceLines(removedServices);
 
                 // The cursor is only reset inside the valid-data branch; when ValidData fails the
                 // wait cursor set above stays in place.
@@ -218,10 +220,7 @@ namespace ZALDETIA.CallOldParadigm
             Cursor.Current = Cursors.WaitCursor;
             if (ValidData(oLIM))
             {
-                // Ticket #517595
-                // Remove all service lines before sending to configurator. No configurator likes having
-                // service lines in the LIM that it doesn't know about.
-                List<clsLineItem> removedServices = oLIM.RemoveServiceLines();
+                List<clsLineItem> removedServices = null;
 
                 // call configurator
                 ConfiguratorStruct ConfigStruct =
@@ -242,6 +241,11 @@ namespace ZALDETIA.CallOldParadigm
 
                 try
                 {
+                    // Ticket #517595
+                    // Remove all service lines before sending to configurator. No configurator likes having
+                    // service lines in the LIM that it doesn't know about.
+                    removedServices = oLIM.RemoveServiceLines();
+
                     if (Configurator != null)
                     {
                         SetupConfigurator(Configurator, ConfigStruct, GetQuoteClientID(), false, true, true, false, oLIM.UnitConfigLastModified, oLIM.BrandID, oLIM.IsDealerQuoteLine, oLocalDomain != null, null, oLIM);
@@ -263,12 +267,12 @@ namespace ZALDETIA.CallOldParadigm
                 }
                 finally
                 {
+                    // Ticket #517595
+                    // Restore previously removed services
+                    oLIM.RestoreServiceLines(removedServices);
+
                     CleanupIfNeeded(ConfiguratorNoDomain, Configurator, oLocalDomain);
                 }
-
-                // Ticket #517595
-                // Restore previously removed services
-                oLIM.RestoreServiceLines(removedServices);
             }
 
             Cursor.Current = Cursors.Default;

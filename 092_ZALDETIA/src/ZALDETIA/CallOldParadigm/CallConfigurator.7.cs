@@ -728,9 +728,8 @@ namespace ZALDETIA.CallOldParadigm
             if (ValidData(oIM))
             {
                 // Service lines are taken off before the configurator sees the master and put back
-                // afterwards. The restore sits outside the try, so it does not run if the
-                // configurator throws.
-                System.Collections.Generic.List<CommonLibrary.Quotation.clsLineItem> oServiceLines = oIM.RemoveServiceLines();
+                // afterwards, also when the configurator throws.
+                System.Collections.Generic.List<CommonLibrary.Quotation.clsLineItem> oServiceLines = null;
 
                 ConfiguratorStruct CS = ObtainConfiguratorStruct((oLDA ?? (ZALDETIA.IDataAccess.IDataAccess)oDA)
                     .GetVersionInfo(oIM.ConfiguratorVersion, oIM.ConfiguratorClass), m_bUseLatestPK, ConfiguratorClasses.Primary);
@@ -742,6 +741,8 @@ namespace ZALDETIA.CallOldParadigm
                 RetrieveConfigurator(CS, out tmpIConfig, out tmpIConfigNet, out tmpAppDomain);
                 try
                 {
+                    oServiceLines = oIM.RemoveServiceLines();
+
                     if (tmpIConfigNet != null)
                     {
                         SetupConfigurator(tmpIConfigNet, CS, Guid.Empty, false, false, false, false, oIM.UnitConfigLastModified, oIM.BrandID, oIM.IsDealerQuoteLine, (tmpAppDomain != null));
@@ -758,9 +759,9 @@ namespace ZALDETIA.CallOldParadigm
                 }
                 finally
                 {
+                    oIM.RestoreServiceLines(oServiceLines);
                     CleanupIfNeeded(tmpIConfig, tmpIConfigNet, tmpAppDomain);
                 }
-                oIM.RestoreServiceLines(oServiceLines);
             }
             return arrRetVal;
         }
