@@ -441,7 +441,7 @@ namespace ZALDETIA.CommonLibrary
           /// <summary>
           /// Numbers parse with the CultureInfo attribute on the node if one is present, and with
           /// the invariant culture otherwise. ClientName, BillingName, IntegrationID, Country,
-          /// CurrencyCode, Tax1, Tax2, TaxID and ClientGroupings are required: if any is missing,
+          /// CurrencyCode, Tax1, Tax2 and TaxID are required: if any is missing,
           /// the read throws NullReferenceException. The other elements are optional, and a missing
           /// one keeps its current value. Extra fields are the exception, since they are cleared.
           /// </summary>
@@ -546,8 +546,8 @@ namespace ZALDETIA.CommonLibrary
                }
 
                xmlNode = node.SelectSingleNode("ClientGroupings");
-               // This element is always required. It is written only when Groupings is non-empty,
-               // so XML from a client with no groupings fails to load here.
+               // This element is written only when Groupings is non-empty. The list's load takes a
+               // missing element as no groupings.
                this.Groupings.LoadSerialization(xmlNode);
                
                xmlNode = node.SelectSingleNode("ExtraFieldLarge");
