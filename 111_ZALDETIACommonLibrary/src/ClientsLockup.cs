@@ -104,7 +104,8 @@ namespace ZALDETIA.CommonLibrary
 
 
 		/// <summary>
-		/// Reads lowercase element names and takes each value from the element's first attribute. A
+		/// Reads lowercase element names and takes each value from the element's first attribute, or
+		/// else the element names and text written by GetSerialization. A
 		/// missing clientid element or attribute throws. The other fields are optional.
 		/// </summary>
 		public void LoadSerialization(XmlNode rootNode)
@@ -116,17 +117,26 @@ namespace ZALDETIA.CommonLibrary
 				provider = new CultureInfo(node.Value, true);
 			}
 
-            ClientID = new Guid(rootNode.SelectSingleNode("clientid").Attributes[0].Value);
+            node = rootNode.SelectSingleNode("clientid");
+            ClientID = node != null ? new Guid(node.Attributes[0].Value) : new Guid(rootNode.SelectSingleNode("ClientID").InnerText);
 			node = rootNode.SelectSingleNode("lockup");
 			if (node != null)
 			{
                 // Expects a numeric enum value here and casts it without a range check.
                 Lockup = (Lockup)Convert.ToInt32(node.Attributes[0].Value);
 			}
+			else if ((node = rootNode.SelectSingleNode("Lockup")) != null)
+			{
+                Lockup = (Lockup)Enum.Parse(typeof(Lockup), node.InnerText);
+			}
 			node = rootNode.SelectSingleNode("cost");
 			if (node != null)
 			{
                 Cost = Convert.ToDouble(node.Attributes[0].Value, provider);
+			}
+			else if ((node = rootNode.SelectSingleNode("Cost")) != null)
+			{
+                Cost = Convert.ToDouble(node.InnerText, provider);
 			}
 			node = rootNode.SelectSingleNode("expirationdate");
 			if (node != null)
@@ -134,6 +144,10 @@ namespace ZALDETIA.CommonLibrary
                 // Parsed with the optional CultureInfo attribute's culture, or the invariant
                 // culture when there is none.
                 ExpirationDate = Convert.ToDateTime(node.Attributes[0].Value, provider);
+			}
+			else if ((node = rootNode.SelectSingleNode("ExpirationDate")) != null)
+			{
+                ExpirationDate = Convert.ToDateTime(node.InnerText, provider);
 			}
 		}
         #endregion Serialization
