@@ -42,6 +42,7 @@ namespace ZALDETIA.CommonLibrary
                 });
 
                 this.DisplayMember = "Value";
+                this.ValueMember = "Value";
                 this.DataSource = oVals;
                 this.DisplayStyle = DataGridViewComboBoxDisplayStyle.ComboBox;
                 this.FlatStyle = FlatStyle.Flat;

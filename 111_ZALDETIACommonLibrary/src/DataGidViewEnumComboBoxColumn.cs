@@ -24,6 +24,7 @@ namespace ZALDETIA.CommonLibrary
         // gives (3, its name).
         Array.ForEach(Enum.GetValues(typeof(T)) as T[], t => oVals.Add(new KeyValuePair<int, string>((int)Enum.Parse(typeof(T), t.ToString()), t.ToString())));
         DisplayMember = "Value";
+        ValueMember = "Value";
         DataSource = oVals;
       }
 
