@@ -55,11 +55,9 @@ namespace ZALDETIA.CommonLibrary
                     if (lineItem.Canceled == Quotation.CanceledStatus.True
                         || lineItem.Deleted)
                     {
-                        // This is break, not continue, so the first canceled or deleted line item
-                        // ends this master's totals. Items after it are left out of the base,
-                        // while the second pass still discounts them. That mismatch shifts the
-                        // percentage derived from a fixed amount.
-                        break;
+                        // A canceled or deleted line item is skipped, as in the second pass, so
+                        // items after it in this master still count toward the base.
+                        continue;
                     }
 
                     // Customer freight has a percentage part and a flat part. For example, with
@@ -259,6 +257,13 @@ namespace ZALDETIA.CommonLibrary
                         quoteDiscountTotals.Add(lineItem.LineItemID, quoteDiscountItemLevelTotal);
                     }
 
+                    // install charge quote discounts are rebuilt on every calculation
+                    foreach (Quotation.Charge installCharge in lineItem.InstallationCharges)
+                    {
+                        installCharge.CustomerExtendedPriceQuoteDiscount = 0;
+                        installCharge.DealerExtendedPriceQuoteDiscount = 0;
+                    }
+
                     // excluded from group/option pricing
                     if (PricingParams.ExludedLIMList != null
                         && PricingParams.ExludedLIMList.Contains(lineItemMaster.LineItemMasterID))
@@ -268,7 +273,7 @@ namespace ZALDETIA.CommonLibrary
                         continue;
                     }
 
-                    // Here a canceled or deleted item uses continue, unlike the break in pass one.
+                    // Here a canceled or deleted item uses continue, as in pass one.
                     if (lineItem.Canceled == Quotation.CanceledStatus.True
                         || lineItem.Deleted)
                     {
@@ -371,9 +376,10 @@ namespace ZALDETIA.CommonLibrary
 
                                         // Install charge discounts are computed on the extended
                                         // price, so no further quantity factor is applied.
-                                        installCharge.DealerExtendedPriceQuoteDiscount = Convert.ToDecimal(installCharge.DealerExtendedPrice) * (quoteDiscountValue / 100);
-                                        quoteDiscount.CalculatedDiscountTotal = quoteDiscount.CalculatedDiscountTotal + installCharge.DealerExtendedPriceQuoteDiscount;
-                                        quoteDiscount.CalculatedDiscountTotalWithCharges = quoteDiscount.CalculatedDiscountTotalWithCharges + installCharge.DealerExtendedPriceQuoteDiscount;
+                                        decimal installChargeDiscount = Convert.ToDecimal(installCharge.DealerExtendedPrice) * (quoteDiscountValue / 100);
+                                        installCharge.DealerExtendedPriceQuoteDiscount += installChargeDiscount;
+                                        quoteDiscount.CalculatedDiscountTotal = quoteDiscount.CalculatedDiscountTotal + installChargeDiscount;
+                                        quoteDiscount.CalculatedDiscountTotalWithCharges = quoteDiscount.CalculatedDiscountTotalWithCharges + installChargeDiscount;
                                         // The charge is recorded once per discount that reaches
                                         // it, so it can be recorded more than once.
                                         quoteDiscountTotals.InstallCharges.AddRecord(installCharge, lineItem.LineItemID);
@@ -454,12 +460,10 @@ namespace ZALDETIA.CommonLibrary
                                         else if (!installCharge.Invoiceable)
                                             continue;
 
-                                        // Assignment means that with several customer discounts
-                                        // only the last one's amount stays on the charge. The
-                                        // running totals have already added each one.
-                                        installCharge.CustomerExtendedPriceQuoteDiscount = Convert.ToDecimal(installCharge.CustomerExtendedPrice) * (quoteDiscountValue / 100);
-                                        quoteDiscount.CalculatedDiscountTotal = quoteDiscount.CalculatedDiscountTotal + installCharge.CustomerExtendedPriceQuoteDiscount;
-                                        quoteDiscount.CalculatedDiscountTotalWithCharges = quoteDiscount.CalculatedDiscountTotalWithCharges + installCharge.CustomerExtendedPriceQuoteDiscount;
+                                        decimal installChargeDiscount = Convert.ToDecimal(installCharge.CustomerExtendedPrice) * (quoteDiscountValue / 100);
+                                        installCharge.CustomerExtendedPriceQuoteDiscount += installChargeDiscount;
+                                        quoteDiscount.CalculatedDiscountTotal = quoteDiscount.CalculatedDiscountTotal + installChargeDiscount;
+                                        quoteDiscount.CalculatedDiscountTotalWithCharges = quoteDiscount.CalculatedDiscountTotalWithCharges + installChargeDiscount;
                                         quoteDiscountTotals.InstallCharges.AddRecord(installCharge, lineItem.LineItemID);
 
                                         if (EnablePriceTotalsTrace)
@@ -658,8 +662,8 @@ namespace ZALDETIA.CommonLibrary
                 quoteDiscountTotals.TotalDealerDiscount += quoteDiscountItemLevelTotal.DealerPriceDiscount * quoteDiscountItemLevelTotal.ItemQty;
             }
 
-            // Install charge discounts are taken from every charge, including deleted,
-            // non-invoiceable or excluded ones. Whatever value each holds is added.
+            // Install charge discounts are taken from every charge. Pass two reset each one first,
+            // so a deleted, non-invoiceable or excluded charge adds nothing.
             foreach (Quotation.clsLineItemMaster lim in Quote.LineItemMasters)
             {
                 foreach (Quotation.clsLineItem li in lim.LineItems)
