@@ -472,8 +472,8 @@ namespace ZALDETIA.CommonLibrary.Purchasing
                         if (!String.IsNullOrEmpty(copiedPtd.WorkOrderNumber))
                         {
                             // Only the text before the first space of the part's work order number
-                            // is kept as the group's work order number.
-                            copiedPpg.WorkOrderNumber = copiedPtd.WorkOrderNumber.Substring(0, copiedPtd.WorkOrderNumber.IndexOf(' '));
+                            // is kept as the group's work order number, or the whole number when it has no space.
+                            copiedPpg.WorkOrderNumber = copiedPtd.WorkOrderNumber.IndexOf(' ') >= 0 ? copiedPtd.WorkOrderNumber.Substring(0, copiedPtd.WorkOrderNumber.IndexOf(' ')) : copiedPtd.WorkOrderNumber;
                         }
 
                         if (!String.IsNullOrEmpty(copiedPtd.QuoteNumber))
