@@ -352,6 +352,7 @@ namespace ZALDETIA.CommonLibrary
                         // the helper reports it as not available today for this client at the
                         // Quote stage; a WSID with no groups is always kept.
                         int iWSID = Convert.ToInt32(pWSIDNode.SelectSingleNode("ID").InnerText);
+                        PGLocal.Clear();
                         XmlNode pPGNode = pWSIDNode.SelectSingleNode("ProductGroups");
                         if (pPGNode != null && pPGNode.ChildNodes.Count > 0)
                         {
