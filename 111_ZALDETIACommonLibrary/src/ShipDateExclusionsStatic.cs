@@ -37,8 +37,6 @@ namespace ZALDETIA.CommonLibrary
                 case ShipDateExclusionTypes.UnitCapacityExceeded:
                     display = CommonLibraryResources.Strings.UnitCapacityExceededShipDateExclusionMessageTypeDisplay;
                     break;
-                // MaxDaysFromToday has display text here but no case in
-                // CreateShipDateExclusionMessage, so loading that type throws.
                 case ShipDateExclusionTypes.MaxDaysFromToday:
                     display = CommonLibraryResources.Strings.MaxDaysFromTodayShipDateExclusionMessageTypeDisplay;
                     break;
@@ -85,6 +83,9 @@ namespace ZALDETIA.CommonLibrary
                     break;
                 case ShipDateExclusionTypes.UnitCapacityExceeded:
                     shipDateExclusion = new UnitCapacityExceededShipDateExclusionMessage();
+                    break;
+                case ShipDateExclusionTypes.MaxDaysFromToday:
+                    shipDateExclusion = new MaxDaysFromTodayShipDateExclusionMessage();
                     break;
                 case ShipDateExclusionTypes.MinDaysFromToday:
                     shipDateExclusion = new MinDaysFromTodayShipDateExclusionMessage();
