@@ -628,9 +628,7 @@ namespace ZALDETIA.RemoteDataAccessSQL
         {
             List<Guid> retVal = new List<Guid>();
 
-            // This calls the same service method as GetBrandVersionFilterRuleClientsP, so both
-            // methods return the same data for a given RuleID.
-            byte[] serializedList = m_oDataAccess.GetBrandVersionFilterRuleClients(RuleID);
+            byte[] serializedList = m_oDataAccess.GetBrandVersionFilterRuleClientGroupings(RuleID);
 
             if (serializedList != null && serializedList.Length > 0)
             {
