@@ -872,8 +872,8 @@ namespace WeltaRia.DECGraphic
                         }
                     }
                 }
-                // This check comes after the lock and tip to tip checks and overrides them for
-                // height and area: the setting alone decides whether the list is enabled.
+                // This check comes after the lock and tip to tip checks; for height and area the
+                // setting can disable the list, but never re-enables a locked or fixed dimension.
                 if (m_oDECConfiguration.WindowGroup.WindowSets.Count > 1)
                 {
                     if (oWindowSet.CustomMulling == false)
@@ -886,7 +886,7 @@ namespace WeltaRia.DECGraphic
                             }
                             else
                             {
-                                listViewAnswers.Enabled = true;
+                                listViewAnswers.Enabled = listViewAnswers.Enabled && (oDimension.Locked == false);
                             }
                         }
                     }
