@@ -1292,9 +1292,9 @@ namespace ZALDETIA.UpdatePK
                         }
                     }
                 }
-                // Lines already in the list were replaced or kept above; only a first edit adds
-                // the line.
-                if (!wasExistingEditedLineEdited)
+                // Lines with a changed configuration were added above and other lines already in
+                // the list were kept; only a first edit adds the line here.
+                else if (!wasExistingEditedLineEdited)
                 {
                     this.m_oLogic.UpdatedLineItemMasters.Add(oMaster);
                 }
