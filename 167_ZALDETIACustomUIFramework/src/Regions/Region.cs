@@ -108,8 +108,8 @@ namespace ZALDETIA.CustomUIFramework.Regions
         {
             get
             {
-                // Filled on the first read from the views that are active at that moment. Later
-                // reads return the same collection.
+                // Filled from the views that are active at that moment. Later reads return the
+                // same collection until a view is added, removed, activated or deactivated.
                 if (m_oActiveViews != null)
                     return m_oActiveViews;
 
@@ -169,6 +169,7 @@ namespace ZALDETIA.CustomUIFramework.Regions
                     Resources.ViewCannotBeNull));
 
             m_oViews.RemoveItem(metaData);
+            m_oActiveViews = null;
         }
 
         /// <summary>
@@ -183,6 +184,7 @@ namespace ZALDETIA.CustomUIFramework.Regions
             // IsActive raises no MetadataChanged.
             if (!oMeta.IsActive)
                 oMeta.IsActive = true;
+            m_oActiveViews = null;
         }
 
         /// <summary>
@@ -195,6 +197,7 @@ namespace ZALDETIA.CustomUIFramework.Regions
             var oMeta = GetItemMetadataOrThrow(view);
             if (oMeta.IsActive)
                 oMeta.IsActive = false;
+            m_oActiveViews = null;
         }
 
         /// <summary>
@@ -242,6 +245,7 @@ namespace ZALDETIA.CustomUIFramework.Regions
                 // Stores a new metadata copy of the wrapper's item, name and active flag, so later
                 // changes to the wrapper do not reach the region.
                 m_oViews.AddItem(new ItemMetadata { IsActive = view.IsActive, Item = view.Item, Name = view.Name });
+                m_oActiveViews = null;
             }
             catch (Exception ex)
             {
