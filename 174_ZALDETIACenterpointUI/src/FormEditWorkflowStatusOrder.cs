@@ -250,7 +250,7 @@ namespace ZALDETIA.CenterpointUI
                     row.Cells[ColumnStatusOrder.Index].Style.BackColor = Color.Gray;
                 }
 
-                row.Cells[ColumnStatusOrder.Index].ReadOnly = true;
+                row.Cells[ColumnStatusOrder.Index].ReadOnly = ws.StatusType != 0;
 
                 row.Tag = ws;
             }
