@@ -177,10 +177,12 @@ namespace WeltaRia
             ret.ParentConfiguratorType = this.ParentConfiguratorType;
             ret.ForCopy = this.ForCopy;
 
-            // When false, LineItemMaster stays null in the copy; it is not shared. When true,
+            // When false, the copy shares the same LineItemMaster reference. When true,
             // this.LineItemMaster must not be null.
             if (cloneLineItemMaster)
                 ret.LineItemMaster = this.LineItemMaster.SmartClone(this.LineItemMaster.Number);
+            else
+                ret.LineItemMaster = this.LineItemMaster;
 
             return ret;
         }
