@@ -529,7 +529,7 @@ namespace ResourceScheduling
 			m_bLoadingSearchResults = false;
 			GetUsersToServiceQuoteResultsParameters getUsersToServiceQuoteResultsParameters = new GetUsersToServiceQuoteResultsParameters();
 			// The user lookup uses the quote reselected above, or Guid.Empty.
-			getUsersToServiceQuoteResultsParameters = m_oProgrammingPoints.GetUsersToServiceQuote(new GetUsersToServiceQuoteParameters(m_oAppObject) { QuoteID = selectedQuote, UserIdList = m_oGetSelectedUsersAction() });
+			getUsersToServiceQuoteResultsParameters = m_oProgrammingPoints.GetUsersToServiceQuote(new GetUsersToServiceQuoteParameters(m_oAppObject) { QuoteID = selectedQuote, UserIdList = m_oGetSelectedUsersAction != null ? m_oGetSelectedUsersAction() : null });
 
 			if (getUsersToServiceQuoteResultsParameters.UserIdList != null && MarkAvailableUsers != null)
 			{// Highlight the users returned for the selected service quote.
@@ -1283,7 +1283,7 @@ namespace ResourceScheduling
 			if (!m_bLoadingSearchResults)
 			{// Notify listeners of the new selection so they know which users to highlight; skipped while results are loading.
 				GetUsersToServiceQuoteResultsParameters getUsersToServiceQuoteResultsParameters = new GetUsersToServiceQuoteResultsParameters();
-				getUsersToServiceQuoteResultsParameters = m_oProgrammingPoints.GetUsersToServiceQuote(new GetUsersToServiceQuoteParameters(m_oAppObject) { QuoteID = selectedQuoteID, UserIdList = m_oGetSelectedUsersAction() });
+				getUsersToServiceQuoteResultsParameters = m_oProgrammingPoints.GetUsersToServiceQuote(new GetUsersToServiceQuoteParameters(m_oAppObject) { QuoteID = selectedQuoteID, UserIdList = m_oGetSelectedUsersAction != null ? m_oGetSelectedUsersAction() : null });
 
 				if (getUsersToServiceQuoteResultsParameters.UserIdList != null && MarkAvailableUsers != null)
 				{// Highlight the users returned for the selected service quote.
@@ -1608,6 +1608,11 @@ namespace ResourceScheduling
 				Dictionary<Guid, DataRow> dictQuotesWithDataRows = new Dictionary<Guid, DataRow>();
 				foreach (DataRow dr in m_dtSearchResults.Rows)
 				{
+					if (bwSearchWorker.CancellationPending)
+					{
+						e.Cancel = true;
+						return;
+					}
 					// Rows are sent in batches of ten, so notes show up before the whole table is
 					// done. For example, 25 rows give calls with 10, 10 and then 5 quotes; the
 					// last 5 go through the call after the loop. With exactly 20 rows the counter
@@ -1635,6 +1640,7 @@ namespace ResourceScheduling
 					UpdateDataRowsWithQuoteNotes(dictQuotesWithDataRows);
 				}
 			}
+			e.Cancel = bwSearchWorker.CancellationPending;
 		}
 
 		/// <summary>
@@ -1686,6 +1692,10 @@ namespace ResourceScheduling
 								tmpString = reader.ReadElementString();
 								dictQuoteNoteNumberToNotes.Add(6, tmpString);
 							}
+						}
+						if (dictQuoteNoteNumberToNotes.Count == 0)
+						{
+							continue;
 						}
 						//Now, update the datatable that will be used in the datagrid.
 						m_bsDataGridViewBinding.RaiseListChangedEvents = false;
