@@ -1,12 +1,16 @@
 using System;
+using System.Collections.Generic;
 using System.Data;
 using System.Data.Common;
 using System.IO;
+using System.Linq;
 using System.Reflection;
 using System.Text;
 using System.Windows.Forms;
 using Xunit;
 using ZALDETIA.CommonLibrary;
+using ZALDETIA.CommonLibrary.Purchasing;
+using ZALDETIA.CommonLibrary.Quotation;
 using ZALDETIA.CommonLibrary.Security;
 
 namespace Suite.Tests
@@ -90,6 +94,73 @@ namespace Suite.Tests
 
             Assert.True(changes.TrackingIsStarted(UserConfigurationChangeWorkflows.LineDefaults));
             Assert.False(changes.TrackingIsStarted(UserConfigurationChangeWorkflows.GlobalChange));
+        }
+
+        // A quote's discounts: a fixed 20 on a master whose first line is canceled is spread over the lines after it
+        // and the install charge (a base of 200, so 10%), and a second discount of 5% reaches the install charge too:
+        // 15 off the line and 15 off the charge.
+        [Fact]
+        public void QuoteDiscountsCountTheLinesAfterACanceledOneAndEveryDiscountOnAnInstallCharge()
+        {
+            var quote = new clsQuotation();
+            var lim = new clsLineItemMaster();
+            lim.AddLineItem(new clsLineItem { DealerPrice = 50, DealerExtendedPrice = 50, Quantity = 1, Canceled = CanceledStatus.True });
+            var line = new clsLineItem { DealerPrice = 100, DealerExtendedPrice = 100, Quantity = 1 };
+            line.InstallationCharges.Add(new Charge { DealerExtendedPrice = 100, Invoiceable = true });
+            lim.AddLineItem(line);
+            quote.LineItemMasters.Add(lim);
+            quote.QuoteDiscounts.Add(new QuoteDiscount { PriceLevel = QuoteDiscountPriceLevel.Dealer, ValueType = QuoteDiscountValueType.FixedAmount, Value = 20 });
+            quote.QuoteDiscounts.Add(new QuoteDiscount { PriceLevel = QuoteDiscountPriceLevel.Dealer, ValueType = QuoteDiscountValueType.Percentage, Value = 5 });
+
+            QuotePricingTotals totals = Pricing.GetQuoteTotals(quote, new QuotePricingParams());
+
+            Assert.Equal(30m, totals.QuoteDiscountTotals.TotalDealerDiscount);
+        }
+
+        // The ship date's exclusions, as the ship date screen lists them (123's FormShipDateExclusionMessages adds the
+        // max days from today one), load back from their binary form.
+        [Fact]
+        public void ShipDateExclusionsWithTheMaxDaysFromTodayOneLoadBack()
+        {
+            var list = new ShipDateExclusionMessageList { new MaxDaysFromTodayShipDateExclusionMessage(30) };
+            var loaded = new ShipDateExclusionMessageList();
+
+            loaded.LoadBinarySerialization(list.GetBinarySerialization());
+
+            Assert.Equal(30, ((MaxDaysFromTodayShipDateExclusionMessage)Assert.Single(loaded)).MaxDaysFromToday);
+        }
+
+        // The product lines with product group dates: a WSID whose only group closed for quoting years ago is filtered
+        // out, and the WSID after it, which has no groups, stays.
+        [Fact]
+        public void ProductLinesKeepAWsidWithoutGroupsListedAfterAClosedOne()
+        {
+            string dates = "<StartQuoteDate>2000-01-01</StartQuoteDate><StartOrderDate>2000-01-01</StartOrderDate>"
+                + "<StartShipDate>2000-01-01</StartShipDate><StopQuoteDate>2001-01-01</StopQuoteDate>"
+                + "<StopOrderDate>2001-01-01</StopOrderDate><StopShipDate>2001-01-01</StopShipDate>";
+            string xml = "<Series><ProductGroupWSIDS><WSID><ID>1</ID><ProductGroups><ProductGroup><ID>1</ID><Name>Old</Name>"
+                + dates + "<IsInclude>False</IsInclude><Clients/></ProductGroup></ProductGroups></WSID><WSID><ID>2</ID></WSID>"
+                + "</ProductGroupWSIDS><SeriesList><Series><Name>Casement</Name><WSIDS><WSID Switch=\"A\">1</WSID>"
+                + "<WSID Switch=\"B\">2</WSID></WSIDS></Series></SeriesList></Series>";
+            var list = new SeriesList();
+
+            list.LoadSerialization(xml, true, Guid.NewGuid());
+
+            Assert.Equal(2, ((SeriesWSID)Assert.Single(list[0].WSIDList)).WSID);
+        }
+
+        // Purchasing's regrouping separates a group of two parts into one group each, the work order number up to its
+        // first space becoming the group's; a number without a space is kept whole.
+        [Fact]
+        public void RegroupingSeparatesPartsWhoseWorkOrderNumbersHaveNoSpace()
+        {
+            var group = new PurchasedPartsGroup();
+            group.PurchasedParts.Add(new PurchasedPart { WorkOrderNumber = "1001 A" });
+            group.PurchasedParts.Add(new PurchasedPart { WorkOrderNumber = "1002" });
+
+            List<PurchasedPartsGroup> groups = PurchaseLib.SeparatePurchasedPartsGroups(new List<PurchasedPartsGroup> { group });
+
+            Assert.Equal(new[] { "1001", "1002" }, groups.Select(g => g.WorkOrderNumber));
         }
     }
 }
