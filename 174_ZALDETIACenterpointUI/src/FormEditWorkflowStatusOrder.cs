@@ -245,12 +245,12 @@ namespace ZALDETIA.CenterpointUI
                 row.Cells[ColumnStatusType.Index].Value = (WorkflowStatusType)ws.StatusType;
                 row.Cells[ColumnStatusOrder.Index].Value = ws.StatusOrder;
 
-                if (ws.StatusType != 0)
+                if (ws.StatusType != (int)WorkflowStatusType.None)
                 {
                     row.Cells[ColumnStatusOrder.Index].Style.BackColor = Color.Gray;
                 }
 
-                row.Cells[ColumnStatusOrder.Index].ReadOnly = ws.StatusType != 0;
+                row.Cells[ColumnStatusOrder.Index].ReadOnly = ws.StatusType != (int)WorkflowStatusType.None;
 
                 row.Tag = ws;
             }
