@@ -527,9 +527,8 @@ namespace ResourceScheduling
 
 			// Notify listeners of the initial selection so the matching users can be highlighted.
 			m_bLoadingSearchResults = false;
-			GetUsersToServiceQuoteResultsParameters getUsersToServiceQuoteResultsParameters = new GetUsersToServiceQuoteResultsParameters();
 			// The user lookup uses the quote reselected above, or Guid.Empty.
-			getUsersToServiceQuoteResultsParameters = m_oProgrammingPoints.GetUsersToServiceQuote(new GetUsersToServiceQuoteParameters(m_oAppObject) { QuoteID = selectedQuote, UserIdList = m_oGetSelectedUsersAction != null ? m_oGetSelectedUsersAction() : null });
+			GetUsersToServiceQuoteResultsParameters getUsersToServiceQuoteResultsParameters = m_oProgrammingPoints.GetUsersToServiceQuote(new GetUsersToServiceQuoteParameters(m_oAppObject) { QuoteID = selectedQuote, UserIdList = m_oGetSelectedUsersAction?.Invoke() });
 
 			if (getUsersToServiceQuoteResultsParameters.UserIdList != null && MarkAvailableUsers != null)
 			{// Highlight the users returned for the selected service quote.
@@ -1282,8 +1281,7 @@ namespace ResourceScheduling
 
 			if (!m_bLoadingSearchResults)
 			{// Notify listeners of the new selection so they know which users to highlight; skipped while results are loading.
-				GetUsersToServiceQuoteResultsParameters getUsersToServiceQuoteResultsParameters = new GetUsersToServiceQuoteResultsParameters();
-				getUsersToServiceQuoteResultsParameters = m_oProgrammingPoints.GetUsersToServiceQuote(new GetUsersToServiceQuoteParameters(m_oAppObject) { QuoteID = selectedQuoteID, UserIdList = m_oGetSelectedUsersAction != null ? m_oGetSelectedUsersAction() : null });
+				GetUsersToServiceQuoteResultsParameters getUsersToServiceQuoteResultsParameters = m_oProgrammingPoints.GetUsersToServiceQuote(new GetUsersToServiceQuoteParameters(m_oAppObject) { QuoteID = selectedQuoteID, UserIdList = m_oGetSelectedUsersAction?.Invoke() });
 
 				if (getUsersToServiceQuoteResultsParameters.UserIdList != null && MarkAvailableUsers != null)
 				{// Highlight the users returned for the selected service quote.
