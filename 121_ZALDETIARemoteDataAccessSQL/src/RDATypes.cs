@@ -1,6 +1,6 @@
 // Types RemoteDataAccessSQL's pieces use and no file of the checkout declares, written from their callers:
-// SQLSprocBuilder (RemoteDataAccessSQL.4), CurrentConfiguratorVersionData (.105), AccessoryManagementType (.49),
-// MessagePayload (.67: the JSON body of an API update message).
+// SQLSprocBuilder (RemoteDataAccessSQL.QuoteVerification), CurrentConfiguratorVersionData (.TwoStepCompanies), AccessoryManagementType (.ManagedAccessoriesAndEDI),
+// MessagePayload (.ArchiveRestore: the JSON body of an API update message).
 using System.Collections.Generic;
 using System.Data;
 using System.Data.SqlClient;

@@ -1,7 +1,7 @@
 // The abstract members of ARemoteDataAccessSQL that no other piece of RemotedDataAccessSQL implements. Each
-// runs its private P helper (RemotedDataAccessSQL.20-22) through the class's reconnect-and-retry pattern (see
+// runs its private P helper (RemotedDataAccessSQL.PrivatePromotionsAndScheduling, .PrivateTouchTimesAndWarranties and .PrivateContactsAndCatalogFiltering) through the class's reconnect-and-retry pattern (see
 // DeleteSalesTerritory); a member with no helper and no remote call forwards to m_oRemoteDataAccessSQL as the
-// one-line forwards of RemotedDataAccessSQL.10 do.
+// one-line forwards of RemotedDataAccessSQL.DisclaimersAndSecurity do.
 using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;

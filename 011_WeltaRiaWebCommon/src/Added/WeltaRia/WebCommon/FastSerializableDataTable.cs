@@ -1,4 +1,4 @@
-// FastSerializableDataTable: missing from the first commit; written from its callers (121 RemotedDataAccessSQL.18/.23):
+// FastSerializableDataTable: missing from the first commit; written from its callers (121 RemotedDataAccessSQL.PrivateQuotesAndUsers/.PrivateTwoStepAndClientLocks):
 // a DataTable the server hands back, in the form FastSerializableDataSet uses (its XML with the schema).
 using System.Data;
 

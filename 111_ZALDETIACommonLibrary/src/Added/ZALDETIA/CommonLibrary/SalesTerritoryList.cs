@@ -14,7 +14,7 @@ namespace ZALDETIA.CommonLibrary
             WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, xml);
         }
         public void LoadBinarySerialization(byte[] data) { WeltaRia.WebCommon.XmlPropertySerialization.LoadList(this, data); }
-        /// <summary>The same, from a reader over the bytes (RemotedDataAccessSQL.22): the rest of its stream.</summary>
+        /// <summary>The same, from a reader over the bytes (RemotedDataAccessSQL.PrivateContactsAndCatalogFiltering): the rest of its stream.</summary>
         public void LoadBinarySerialization(WeltaRia.WebCommon.SerializationReader reader) { System.IO.MemoryStream rest = new System.IO.MemoryStream(); reader.BaseStream.CopyTo(rest); LoadBinarySerialization(rest.ToArray()); }
     }
 }

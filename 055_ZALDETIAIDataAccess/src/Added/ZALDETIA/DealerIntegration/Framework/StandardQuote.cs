@@ -1,5 +1,5 @@
 // StandardQuote: the dealer integration framework's quote, declared nowhere in the checkout; written from its callers
-// (055 ARemoteDataAccessSQL.LoadIntegrationQuoteInfo, 121 RemoteDataAccessSQL.106/107, 216). Its XML form (GetSerialization,
+// (055 ARemoteDataAccessSQL.LoadIntegrationQuoteInfo, 121 RemoteDataAccessSQL.DeleteClientSupport/.IntegrationLineItems, 216). Its XML form (GetSerialization,
 // the standard quote XML that 216 writes) is that of its public properties.
 namespace ZALDETIA.DealerIntegration.Framework
 {

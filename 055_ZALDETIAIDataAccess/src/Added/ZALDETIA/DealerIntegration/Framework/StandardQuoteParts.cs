@@ -1,5 +1,5 @@
 // The dealer integration framework's quote parts (line item masters, line items, payments, additional fields), declared
-// nowhere in the checkout; written from their callers (121 RemoteDataAccessSQL.106/107 fill them for StandardQuote; 216's
+// nowhere in the checkout; written from their callers (121 RemoteDataAccessSQL.DeleteClientSupport/.IntegrationLineItems fill them for StandardQuote; 216's
 // quote processor fills them with its totals, custom fields, installation charges and line item options).
 using System.Collections.Generic;
 
