@@ -21,7 +21,7 @@ namespace WeltaRia
         private ZALDETIA.ICustomLineData.ICustomLineData customLineItemData;
         private WeltaRia.ProgrammingPoints.AProgrammingPoints m_oProgrammingPoints;
 
-        // Backing fields of the deferred-request flags (.2 holds the properties, under m_oDeferredLocker).
+        // Backing fields of the deferred-request flags (MasterControlQoute.ToolbarButtonStates.cs holds the properties, under m_oDeferredLocker).
         private readonly object m_oDeferredLocker = new object();
         private bool m_bDeferredDisplayQuoteRequired;
 
