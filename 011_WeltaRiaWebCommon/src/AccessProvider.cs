@@ -111,7 +111,7 @@ namespace WeltaRia.WebCommon
 		ErrorServerDataNeedsRefreshServerSideOnly = 56,
 		// Named by 009 (Form1).
 		BadProgram = 57,
-		// Named by 009 (Form1.11, Form1.13).
+		// Named by 009 (Form1.SaveToServerAndExport, Form1.CloseQuoteAndStatusActions).
 		Q_SAVE_OTHER_COMPUTER_STATUS = 58, CompanyBlockedForOrders = 59,
 	    // Named by 118 (the load test wrapper): its own failures, before and at the server.
 	    InternalError = 60, InternalServerError = 61

@@ -1,4 +1,4 @@
-// CreateAlternateOptions: missing from the first commit; written from its callers (FormAlternateQuote, FORM1.26.CS,
+// CreateAlternateOptions: missing from the first commit; written from its callers (FormAlternateQuote, Form1.CreateAlternateAndCopy.cs,
 // CreateAlternateFromCustomRegionEventArgs). The alternate form's choices: the base's name, comment and lines, plus the
 // change process to run on the new alternate.
 using ZALDETIA.GlobalChanges;

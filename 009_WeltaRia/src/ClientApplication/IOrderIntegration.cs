@@ -1,4 +1,4 @@
-// IOrderIntegration: missing from the first commit; written from its callers (Form1.28, Form1.31). The order integration
+// IOrderIntegration: missing from the first commit; written from its callers (Form1.DeleteImportAndServiceOrders, Form1.OrderIntegrationAndLogOff). The order integration
 // export that a dealer's own assembly supplies (ClientOrderIntegrationData names its assembly and class).
 namespace WeltaRia.ClientApplication
 {

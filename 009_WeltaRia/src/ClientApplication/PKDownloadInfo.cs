@@ -1,5 +1,5 @@
-// PKDownloadInfo(List) and PKBrandedVersionInfo(List): missing from the first commit; written from their callers (Form1.8,
-// Form1.23: the missing product knowledge (PK) check before a quote opens or is copied).
+// PKDownloadInfo(List) and PKBrandedVersionInfo(List): missing from the first commit; written from their callers (Form1.NewQuote,
+// Form1.PKDownload: the missing product knowledge (PK) check before a quote opens or is copied).
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -70,7 +70,7 @@ namespace WeltaRia.ClientApplication
 
     public class PKBrandedVersionInfoList : List<PKBrandedVersionInfo>
     {
-        /// <summary>Holds each configurator version once per brand (Form1.23: "once per brand, plus a brand-0 entry").</summary>
+        /// <summary>Holds each configurator version once per brand (Form1.PKDownload: "once per brand, plus a brand-0 entry").</summary>
         public void Add(Guid configuratorID, Guid versionID, int pkVersion, int brandID)
         {
             if (Exists(i => i.ConfiguratorID == configuratorID && i.VersionID == versionID && i.PKVersion == pkVersion && i.Brands.Contains(brandID)))

@@ -1,4 +1,4 @@
-// QuoteDownload and FormQuoteShellDownload: missing from the first commit; written from their caller (Form1.35, the quote
+// QuoteDownload and FormQuoteShellDownload: missing from the first commit; written from their caller (Form1.FolderUpdatesAndCredits, the quote
 // shell download). One quote shell that is newer on the server, and the dialog that lets the user pick which to download.
 using System;
 using System.Collections.Generic;

@@ -1,4 +1,4 @@
-// ISpecialOrder, ISpecialOrderForOrdering: missing from the first commit; written from their callers (Form1.33,
+// ISpecialOrder, ISpecialOrderForOrdering: missing from the first commit; written from their callers (Form1.MenuEventHandlers,
 // Form1_DoSpecialOrder, FormSpecialOrderList): the special order list form, built in or loaded from
 // AppConfig.SpecialOrderAssembly/SpecialOrderListClass; Form1 shows it as a Form.
 namespace WeltaRia.SpecialOrder

@@ -108,7 +108,7 @@ namespace ZALDETIA.CommonLibrary.PerformanceData
 		ApplicationCloseTime = 10067, CPEntireLogin, CopyQuote, CopyTime, FaxReport, ImportQuote, Order, ParadigmConnectToRemoteDatabase, TimeBetweenLoginCompletionAndMainScreen,
 		// Named by 009 (WeltaRia.ClientApplication).
 		Copy = 10175,
-		// Named by 009 (Form1.26, Form1.34).
+		// Named by 009 (Form1.CreateAlternateAndCopy, Form1.HotkeysAndAdminMenus).
 		CreateAlternateBeforeClone = 10176, CreateAlternate = 10177, OrderPKRules = 10178,
 		// appended for 078 MasterControlQoute (h078b)
 		BuildANumberOfVariationsOnALinesSeriesInMs = 10179,

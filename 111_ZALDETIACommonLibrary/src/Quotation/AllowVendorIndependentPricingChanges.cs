@@ -18,7 +18,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
         Standard = 7,
         // Named by 009 (Form1).
         CompanyPreferenceDriven = 8, EnterPricing, ShowAll, Yes_AllowManufacturerToChangeAllVendorPrices,
-        // Named by 009 (Form1.26).
+        // Named by 009 (Form1.CreateAlternateAndCopy).
         IntegratedAltsOnly = 12
     }
 }

@@ -21,7 +21,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		Clear = 11, CreateNew, DB_UNCLEANED, Quote, QuoteHeaderChangedOnServer, Updated, downloadNeeded, uploadNeeded,
 		// Named by 009 (WeltaRia.ClientApplication).
 		CacheQuoteFailed = 42,
-		// Named by 009 (Form1.26).
+		// Named by 009 (Form1.CreateAlternateAndCopy).
 		DeleteSave = 43, Save = 44,
 		// appended for 078 MasterControlQoute (h078b)
 		QuoteStructureDirty = 45,

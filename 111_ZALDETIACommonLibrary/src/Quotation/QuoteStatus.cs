@@ -139,7 +139,7 @@ namespace ZALDETIA.CommonLibrary.Quotation
 		AccessKeyCreated = 203, ApprovalCreated, CommitRequest, Copy, Created, CreatedViaParadigm, CustomerWaiting = 210, DealerApproved, DealerWaiting, ExternalDealerWaiting, ExternalPreview, ExternalQuote, Imported_ZALDETIACenterPoint_Net = 217, Imported_ZALDETIACenterPoint_Net_Accepted, OnLinePreView, OnLinePreViewCreation, OrderedUnsubmitted = 222, Orphaned, PossibleChanges, Purged, ReOrder, ReadyForReview, ResendQuote, Uncertified, Voided, VoidedStruckOff,
         // Named by 009 (Form1).
         SPECIAL_ORDER = SpecialOrder, OrderUnsubmitted = OrderedUnsubmitted, qsArchived = Archived, qsContract = Contract, qsOrderSubmitted = OrderSubmitted, qsPendingPO = POPending, qsReOrder = ReOrder, AsObtained = VoidedStruckOff + 1, AutoQuote, ChangeOrder, ChangedInPostconfiguration, CheckedOut, Contracting, Live = 239, OrderDeleted = 241, Packaged, PendingPriced = 244, Priced, QuoteInEdit, QuoteQueuedForOrder, Source, SpecialOrderEngineerFinalApproval, SubmittedForOrder, qsDraft, qsOrderApproval, qsOrderDraft, qsPOStarted, qsPartialShipped,
-        // Named by 009 (Form1): a status of its own beside PendingOrder (Form1.24 switches on both).
+        // Named by 009 (Form1): a status of its own beside PendingOrder (Form1.FormUpdates switches on both).
         pendingOrder = 522,
         InProgress = 524,
         // Named by 006 (special order screens: direct entry while the ordered quote is in engineering).

@@ -1,5 +1,5 @@
-// RefreshQuoteDisplayFromCustomRegionEvent: missing from the first commit; written from its callers (Form1.20, Form1.7,
-// FORM1.26.CS), like the other custom region events beside it.
+// RefreshQuoteDisplayFromCustomRegionEvent: missing from the first commit; written from its callers (Form1.LoadAndStaticEvents, Form1.VersionNoticesAndDispose,
+// Form1.CreateAlternateAndCopy.cs), like the other custom region events beside it.
 using ZALDETIA.CustomUIFramework.Events;
 
 namespace WeltaRia.ClientApplication.CustomUI
