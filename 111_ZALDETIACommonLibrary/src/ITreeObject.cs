@@ -1,5 +1,5 @@
-// ITreeObject: missing from the first commit; written from its callers. A node of a product tree kept in a flat
-// list (ImageOverlayTreeNode implements it; InTreeList orders and regroups them by these members).
+// ITreeObject: a node of a product tree kept in a flat list (ImageOverlayTreeNode implements it; InTreeList orders and
+// regroups them by these members).
 namespace ZALDETIA.CommonLibrary
 {
     public interface ITreeObject

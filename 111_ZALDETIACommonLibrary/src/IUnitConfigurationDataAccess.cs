@@ -1,5 +1,5 @@
-// Where a line item master's unit configuration is loaded from (missing from the first commit): the local,
-// remote and remoted data access classes beside this file implement it, and clsLineItemMaster calls it.
+// Where a line item master's unit configuration is loaded from: the local, remote and remoted data access classes
+// beside this file implement it, and clsLineItemMaster calls it.
 namespace ZALDETIA.CommonLibrary
 {
     public interface IUnitConfigurationDataAccess

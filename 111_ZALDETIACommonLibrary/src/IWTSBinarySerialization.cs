@@ -1,5 +1,5 @@
-// IWTSBinarySerialization: missing from the first commit; written from its callers. An object that writes itself
-// with a SerializationWriter and reads itself back; the WELLERIABinarySerialization* bases and their lists implement it.
+// IWTSBinarySerialization: an object that writes itself with a SerializationWriter and reads itself back; the
+// WELLERIABinarySerialization* bases and their lists implement it.
 using WeltaRia.WebCommon;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,5 +1,5 @@
-// IWTSBinarySerializationWithTag: missing from the first commit; written from its callers. An object that
-// serializes itself with a tag passed along (WELLERIABinarySerializationWithTag implements it).
+// IWTSBinarySerializationWithTag: an object that serializes itself with a tag passed along
+// (WELLERIABinarySerializationWithTag implements it).
 using System.IO;
 using WeltaRia.WebCommon;
 

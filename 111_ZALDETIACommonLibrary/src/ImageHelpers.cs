@@ -1,5 +1,5 @@
-// ImageHelpers: missing from the first commit; written from its callers (004's UI.ImageHelpers, 232, 087): a picture
-// scaled to fit a fixed-size bitmap, centred on the back colour.
+// ImageHelpers, used by 004's UI.ImageHelpers, 232 and 087: a picture scaled to fit a fixed-size bitmap, centred on the
+// back colour.
 using System;
 using System.Drawing;
 using System.Drawing.Drawing2D;

@@ -1,4 +1,4 @@
-// InTreeTypes: missing from the first commit; written from its callers. The kind of a product tree node.
+// InTreeTypes: the kind of a product tree node.
 namespace ZALDETIA.CommonLibrary
 {
     public enum InTreeTypes

@@ -1,4 +1,4 @@
-// How line-level installation charges are worked out (missing from the first commit).
+// How line-level installation charges are worked out.
 namespace ZALDETIA.CommonLibrary
 {
     public enum InstallationChargeMethod

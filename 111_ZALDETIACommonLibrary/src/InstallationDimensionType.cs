@@ -1,4 +1,4 @@
-// InstallationDimensionType: missing from the first commit; written from its callers. What an installation range measures.
+// InstallationDimensionType: what an installation range measures.
 namespace ZALDETIA.CommonLibrary
 {
     public enum InstallationDimensionType

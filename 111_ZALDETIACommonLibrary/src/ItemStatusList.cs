@@ -1,7 +1,6 @@
-// ItemStatusList, AItemStatus, BaseItemStatus: missing from the first commit; written from their callers
-// (078 QuoteResponse, QuoteResponseBaseData): the status entries a supplier sends back for an order, as an
-// "ItemStatusList" XML document; each entry has a type (ItemStatusTypes), the group (tab) it shows under,
-// and for the Base type a name and a value.
+// ItemStatusList, AItemStatus, BaseItemStatus, used by 078 (QuoteResponse, QuoteResponseBaseData): the status entries a
+// supplier sends back for an order, as an "ItemStatusList" XML document; each entry has a type (ItemStatusTypes), the
+// group (tab) it shows under, and for the Base type a name and a value.
 using System.Collections.Generic;
 using System.Text;
 using System.Xml;

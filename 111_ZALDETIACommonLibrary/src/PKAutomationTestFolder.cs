@@ -1,6 +1,6 @@
 // PKAutomationTestFolder, PricingPackage: a PK test template's stock unit test folder and its source price list package
-// (rows of PKAutomationTestFolder and PKAutomationPackage); missing from the first commit; written from their callers
-// (121 RemoteDataAccessSQL.PKTestAutomation through PKTestTemplate.StockUnits / SourcePL).
+// (rows of PKAutomationTestFolder and PKAutomationPackage), used by 121 RemoteDataAccessSQL.PKTestAutomation through
+// PKTestTemplate.StockUnits / SourcePL.
 using System;
 
 namespace ZALDETIA.CommonLibrary

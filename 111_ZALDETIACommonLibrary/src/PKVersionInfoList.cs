@@ -1,5 +1,5 @@
-// PKVersionInfoList / PKVersionInfo: missing from the first commit; written from their callers (072's FillServerPKInfo
-// loads the server's package versions of a configurator; 019 sorts them by Version and lists them).
+// PKVersionInfoList / PKVersionInfo: the server's package versions of a configurator, as 072's FillServerPKInfo loads
+// them; 019 sorts them by Version and lists them.
 using System;
 using System.Collections.Generic;
 

@@ -1,5 +1,5 @@
-// PayTerms: missing from the first commit; written from its callers (QuoteSaveContainer (ClientInformationPassedToConfigurator for DiscountInfo) writes and reads it inside its
-// own XML and binary forms): a payment term a client can be given (121 reads them from the PayTerms table).
+// PayTerms: a payment term a client can be given (121 reads them from the PayTerms table); QuoteSaveContainer
+// (ClientInformationPassedToConfigurator for DiscountInfo) writes and reads it inside its own XML and binary forms.
 using System;
 using System.Globalization;
 using System.Xml;

@@ -1,4 +1,4 @@
-// PayTermsList: missing from the first commit; written from its callers (QuoteSaveContainer (ClientInformationPassedToConfigurator for DiscountInfo)): the PayTerms records, in order.
+// PayTermsList, used by QuoteSaveContainer (ClientInformationPassedToConfigurator for DiscountInfo): the PayTerms records, in order.
 using System;
 using System.Text;
 using System.Xml;

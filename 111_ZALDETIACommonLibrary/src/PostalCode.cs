@@ -1,4 +1,4 @@
-// PostalCode: missing from the first commit; written from its callers (106's search of the PostalCodeMaster table).
+// PostalCode, used by 106's search of the PostalCodeMaster table.
 namespace ZALDETIA.CommonLibrary
 {
     public class PostalCode

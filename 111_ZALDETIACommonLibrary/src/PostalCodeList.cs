@@ -1,4 +1,4 @@
-// PostalCodeList: missing from the first commit; written from its callers (106's PostalCodeSearch).
+// PostalCodeList, used by 106's PostalCodeSearch.
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary

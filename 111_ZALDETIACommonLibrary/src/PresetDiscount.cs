@@ -1,5 +1,5 @@
-// PresetDiscount: missing from the first commit; written from its callers (121 attaches one to a discount's effective
-// date from the preset columns; 106 stores its ID with the date): a named preset discount percent.
+// PresetDiscount: a named preset discount percent (121 attaches one to a discount's effective date from the preset
+// columns; 106 stores its ID with the date).
 using System;
 
 namespace ZALDETIA.CommonLibrary

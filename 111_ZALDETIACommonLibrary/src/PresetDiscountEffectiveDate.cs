@@ -1,5 +1,4 @@
-// PresetDiscountEffectiveDate: missing from the first commit; written from its callers (106 and 121: the percent of a
-// preset discount over a span of dates).
+// PresetDiscountEffectiveDate, used by 106 and 121: the percent of a preset discount over a span of dates.
 using System;
 
 namespace ZALDETIA.CommonLibrary

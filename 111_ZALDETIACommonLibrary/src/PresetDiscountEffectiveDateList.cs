@@ -1,4 +1,4 @@
-// PresetDiscountEffectiveDateList: missing from the first commit; written from its callers (IDataAccess, 106, 121).
+// PresetDiscountEffectiveDateList, used by IDataAccess, 106 and 121.
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary

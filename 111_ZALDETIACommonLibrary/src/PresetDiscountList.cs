@@ -1,5 +1,4 @@
-// PresetDiscountList: missing from the first commit; written from its callers (214's discount editor lists the preset
-// discounts a client's discount can take).
+// PresetDiscountList, used by 214's discount editor, which lists the preset discounts a client's discount can take.
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary

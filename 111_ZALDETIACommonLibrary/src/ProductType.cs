@@ -1,5 +1,4 @@
-// ProductType: missing from the first commit; written from its callers (106 and 121 read the ProductTypes table's
-// ProductTypeID as ID, and Name).
+// ProductType, used by 106 and 121, which read the ProductTypes table's ProductTypeID as ID, and Name.
 namespace ZALDETIA.CommonLibrary
 {
     public class ProductType

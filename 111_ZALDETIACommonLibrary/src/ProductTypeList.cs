@@ -1,4 +1,4 @@
-// ProductTypeList: missing from the first commit; written from its callers (IDataAccess.GetProductTypes, 106, 121).
+// ProductTypeList, used by IDataAccess.GetProductTypes, 106 and 121.
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,5 +1,5 @@
-// Progress: missing from the first commit; written from its callers (the login's steps in 205 and 057 report what they
-// do to the progress display they are handed, which may be none).
+// Progress: the login's steps in 205 and 057 report what they do to the progress display they are handed, which may be
+// none.
 namespace ZALDETIA.CommonLibrary
 {
     public static class Progress

@@ -1,4 +1,4 @@
-// ReportAssociation: missing from the first commit; written from its caller (106 sets a report's HasClientAssociations).
+// ReportAssociation, used by 106 when it sets a report's HasClientAssociations.
 using System;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,4 +1,4 @@
-// ReportAssociations: missing from the first commit; written from its callers (106's UpdateReportAssociationSetting).
+// ReportAssociations, used by 106's UpdateReportAssociationSetting.
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,5 +1,5 @@
-// SQLHelper: missing from the first commit; written from its callers (date pickers and quote dates take its smalldatetime
-// bounds; client search, product groups and inventory costing build SQL text with it).
+// SQLHelper: date pickers and quote dates take its smalldatetime bounds; client search, product groups and inventory
+// costing build SQL text with it.
 using System;
 using System.Collections.Generic;
 using System.Linq;

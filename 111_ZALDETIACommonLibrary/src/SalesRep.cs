@@ -1,5 +1,5 @@
-// SalesRep: missing from the first commit; written from its callers (QuoteSaveContainer (ClientInformationPassedToConfigurator for DiscountInfo) writes and reads it inside its
-// own XML and binary forms): a sales representative of the dealer (121 reads them from the SalesRep table).
+// SalesRep: a sales representative of the dealer (121 reads them from the SalesRep table); QuoteSaveContainer
+// (ClientInformationPassedToConfigurator for DiscountInfo) writes and reads it inside its own XML and binary forms.
 using System;
 using System.Globalization;
 using System.Xml;

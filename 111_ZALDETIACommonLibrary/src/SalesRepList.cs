@@ -1,4 +1,4 @@
-// SalesRepList: missing from the first commit; written from its callers (QuoteSaveContainer (ClientInformationPassedToConfigurator for DiscountInfo)): the SalesRep records, in order.
+// SalesRepList, used by QuoteSaveContainer (ClientInformationPassedToConfigurator for DiscountInfo): the SalesRep records, in order.
 using System;
 using System.Text;
 using System.Xml;

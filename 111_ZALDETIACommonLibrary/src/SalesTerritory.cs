@@ -1,4 +1,4 @@
-// SalesTerritory: missing from the first commit; written from its callers (106: a row of the SalesTerritories table).
+// SalesTerritory, used by 106: a row of the SalesTerritories table.
 namespace ZALDETIA.CommonLibrary
 {
     public class SalesTerritory

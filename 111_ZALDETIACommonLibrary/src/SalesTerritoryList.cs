@@ -1,4 +1,4 @@
-// SalesTerritoryList: missing from the first commit; written from its callers (106's AddSalesTerritories and GetSalesTerritories).
+// SalesTerritoryList, used by 106's AddSalesTerritories and GetSalesTerritories.
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,5 +1,5 @@
-// SerializationExtensions: missing from the first commit; written from its callers (059's window and door configurator
-// hands a PK update's question and answer snapshots over as XML and reads them back).
+// SerializationExtensions, used by 059's window and door configurator, which hands a PK update's question and answer
+// snapshots over as XML and reads them back.
 using System.IO;
 using System.Xml.Serialization;
 

@@ -1,5 +1,5 @@
-// ShippingBranch: missing from the first commit; written from its callers (QuoteSaveContainer (ClientInformationPassedToConfigurator for DiscountInfo) writes and reads it inside its
-// own XML and binary forms): a branch that orders ship from (121 reads them from the ShippingBranch table).
+// ShippingBranch: a branch that orders ship from (121 reads them from the ShippingBranch table); QuoteSaveContainer
+// (ClientInformationPassedToConfigurator for DiscountInfo) writes and reads it inside its own XML and binary forms.
 using System;
 using System.Collections.Generic;
 using System.Data;

@@ -1,4 +1,4 @@
-// ShippingBranchList: missing from the first commit; written from its callers (QuoteSaveContainer (ClientInformationPassedToConfigurator for DiscountInfo)): the ShippingBranch records, in order.
+// ShippingBranchList, used by QuoteSaveContainer (ClientInformationPassedToConfigurator for DiscountInfo): the ShippingBranch records, in order.
 using System;
 using System.Text;
 using System.Xml;

@@ -1,4 +1,4 @@
-// String helpers that the configuration and data layers call (missing from the first commit).
+// String helpers that the configuration and data layers call.
 namespace ZALDETIA.CommonLibrary
 {
     public static class StringExtensions

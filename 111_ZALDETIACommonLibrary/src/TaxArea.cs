@@ -1,5 +1,4 @@
-// TaxArea: missing from the first commit; written from its caller (123 baseMainControl.TaxAreaCodeList, which finds one
-// by ID or by name). A tax area code.
+// TaxArea: a tax area code, used by 123 baseMainControl.TaxAreaCodeList, which finds one by ID or by name.
 using System;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,7 +1,7 @@
-// TranslationHelper: missing from the first commit; written from its callers (clsNameValueVisible.DisplayName, which
-// shows the raw name when this gives an empty string; the Translator, which loads the price-mod translations into it;
-// the local data access, which loads the discount translations; the loading splash and the image converters, which
-// look for an image of the user's language beside the program).
+// TranslationHelper, used by clsNameValueVisible.DisplayName (which shows the raw name when this gives an empty
+// string), the Translator (which loads the price-mod translations into it), the local data access (which loads the
+// discount translations), and the loading splash and the image converters (which look for an image of the user's
+// language beside the program).
 using System.Collections.Generic;
 using System.Globalization;
 

@@ -1,5 +1,5 @@
-// UIHelper: missing from the first commit; written from its callers (the training window re-enables itself; the image
-// helpers free the bitmap handle the shell gave them; the loading splash brings itself to the front). Windows calls, as the callers name them.
+// UIHelper: Windows calls, as the callers name them (the training window re-enables itself; the image helpers free the
+// bitmap handle the shell gave them; the loading splash brings itself to the front).
 using System;
 using System.Runtime.InteropServices;
 

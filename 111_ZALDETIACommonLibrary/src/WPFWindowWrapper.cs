@@ -1,5 +1,5 @@
-// WPFWindowWrapper: missing from the first commit; written from its callers: the base of the suite's WPF windows
-// (029, 078, 009 ...), and the helper that gives a WPF window the Windows Forms icon of the form that opens it.
+// WPFWindowWrapper: the base of the suite's WPF windows (029, 078, 009 ...), and the helper that gives a WPF window the
+// Windows Forms icon of the form that opens it.
 using System.Drawing;
 using System.IO;
 using System.Windows;

@@ -1,5 +1,5 @@
-// WinFormsWindowHandleWrapper: missing from the first commit; written from its callers (009, 132, 165, 233): a native
-// window handle (a WPF window's) handed to Windows Forms as a dialog owner.
+// WinFormsWindowHandleWrapper, used by 009, 132, 165 and 233: a native window handle (a WPF window's) handed to Windows
+// Forms as a dialog owner.
 using System;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,6 +1,6 @@
-// WorkflowAssociation: missing from the first commit; written from its callers (219's workflow forms) and the rows
-// RemoteDataAccessSQL keeps in WorkflowAssociations: one order type, business segment and client a workflow applies to.
-// Two associations are equal when the three match, whatever workflow they belong to.
+// WorkflowAssociation, used by 219's workflow forms and kept by RemoteDataAccessSQL as a row of WorkflowAssociations:
+// one order type, business segment and client a workflow applies to. Two associations are equal when the three match,
+// whatever workflow they belong to.
 using System;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,5 +1,5 @@
-// WorkflowEventArgs: missing from the first commit; named by the WorkflowEventHandler delegate (Events.cs); 219's
-// WorkflowHelper reads the quote's workflow and task it is about, and answers whether the task (and engineering) completed.
+// WorkflowEventArgs, used by the WorkflowEventHandler delegate (Events.cs); 219's WorkflowHelper reads the quote's
+// workflow and task it is about, and answers whether the task (and engineering) completed.
 using System;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,4 +1,4 @@
-// WorkflowGroup: missing from the first commit; written from its callers (106's cache of the WorkflowGroups table).
+// WorkflowGroup, used by 106's cache of the WorkflowGroups table.
 namespace ZALDETIA.CommonLibrary
 {
     public class WorkflowGroup

@@ -1,4 +1,4 @@
-// WorkflowGroupList: missing from the first commit; written from its callers (IDataAccess.GetAllWorkflowGroups, 106, 121).
+// WorkflowGroupList, used by IDataAccess.GetAllWorkflowGroups, 106 and 121.
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary

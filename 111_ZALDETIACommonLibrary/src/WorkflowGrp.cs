@@ -1,5 +1,4 @@
-// WorkflowGrp: missing from the first commit; written from its callers (106 and 121: a row of the WorkflowGroup table
-// with the workflow statuses of the group).
+// WorkflowGrp, used by 106 and 121: a row of the WorkflowGroup table with the workflow statuses of the group.
 namespace ZALDETIA.CommonLibrary
 {
     public class WorkflowGrp

@@ -1,4 +1,4 @@
-// WorkflowInfo: missing from the first commit; written from its callers (055 ARemoteDataAccessSQL, 121).
+// WorkflowInfo, used by 055 ARemoteDataAccessSQL and 121.
 namespace ZALDETIA.CommonLibrary
 {
     public class WorkflowInfo

@@ -1,5 +1,5 @@
-// WorkflowLink: missing from the first commit; written from its callers (QuoteWFLink derives from it, 121 fills it
-// from the workflow link table). A link from a parent task to a child task of a workflow.
+// WorkflowLink: a link from a parent task to a child task of a workflow (QuoteWFLink derives from it, 121 fills it from
+// the workflow link table).
 using System;
 using System.Globalization;
 using System.Text;

@@ -1,5 +1,4 @@
-// WorkflowLinkList: missing from the first commit; written from its callers (QuoteWFLinkList derives from it, 121
-// fills one per workflow). The links of a workflow.
+// WorkflowLinkList: the links of a workflow (QuoteWFLinkList derives from it, 121 fills one per workflow).
 using System;
 
 namespace ZALDETIA.CommonLibrary

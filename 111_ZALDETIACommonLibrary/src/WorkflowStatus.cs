@@ -1,5 +1,5 @@
-// WorkflowStatus: missing from the first commit; written from its callers (106 and 121 read and write the
-// workflowstatuses table's ID, Name, Type and StatusOrder).
+// WorkflowStatus, used by 106 and 121, which read and write the workflowstatuses table's ID, Name, Type and
+// StatusOrder.
 namespace ZALDETIA.CommonLibrary
 {
     public class WorkflowStatus

@@ -1,4 +1,4 @@
-// WorkflowStatusList: missing from the first commit; written from its callers (IDataAccess.LoadWorkflowStatus, 106, 121).
+// WorkflowStatusList, used by IDataAccess.LoadWorkflowStatus, 106 and 121.
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,5 +1,5 @@
-// XMLMerger: missing from the first commit; written from its callers (106 and 121 lay a user's or client's security
-// XML over the group's or parent client's: the second document's entries win, the first's others stay).
+// XMLMerger, used by 106 and 121 to lay a user's or client's security XML over the group's or parent client's: the
+// second document's entries win, the first's others stay.
 using System.Xml;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,5 +1,5 @@
-// ZALDETIAProgressCallback4Invoker: missing from the first commit; written from its callers (the quote download, the
-// import, the cache options): each call runs on the progress control's own thread through its Invoke.
+// ZALDETIAProgressCallback4Invoker, used by the quote download, the import and the cache options: each call runs on the
+// progress control's own thread through its Invoke.
 using System;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,5 +1,5 @@
-// ZALDETIAThreadBox2: missing from the first commit; written from its callers (171's splash: the modal progress dialog
-// that a login's worker thread is handed as its progress display, reports to through Invoke, and closes when done).
+// ZALDETIAThreadBox2, used by 171's splash: the modal progress dialog that a login's worker thread is handed as its
+// progress display, reports to through Invoke, and closes when done.
 using System;
 using System.Drawing;
 using System.Windows.Forms;

@@ -1,6 +1,6 @@
-// ZALDETIAThreadBox3: missing from the first commit; written from its caller (269's FormCreateSizingGrids): the modal
-// progress dialog a worker thread writes its status lines to through Invoke; the lines stay in a log the user reads and
-// closes with OK (Cancel, where offered, stops the work).
+// ZALDETIAThreadBox3, used by 269's FormCreateSizingGrids: the modal progress dialog a worker thread writes its status
+// lines to through Invoke; the lines stay in a log the user reads and closes with OK (Cancel, where offered, stops the
+// work).
 using System.Drawing;
 using System.Windows.Forms;
 

@@ -1,6 +1,6 @@
-// ZALDETIAThreadBox4, ZALDETIAThreadBox5: missing from the first commit; written from their callers (070's certify,
-// book, lead time, order, server save and archive restore, and others): the modal progress dialog a worker thread is
-// handed and drives through Invoke (IASIProgressCallback4), holding the progress control ZALDETIAThreadControl4.
+// ZALDETIAThreadBox4, ZALDETIAThreadBox5, used by 070's certify, book, lead time, order, server save and archive
+// restore, and others: the modal progress dialog a worker thread is handed and drives through Invoke
+// (IASIProgressCallback4), holding the progress control ZALDETIAThreadControl4.
 using System.Drawing;
 using System.Windows.Forms;
 
