@@ -1,4 +1,4 @@
-// One A/B test code applied to a quote (missing from the first commit): the code, its action code, the group and why.
+// One A/B test code applied to a quote: the code, its action code, the group and why.
 namespace ZALDETIA.CommonLibrary.ABTesting
 {
     public class ABTestCode

@@ -1,4 +1,4 @@
-// The A/B test codes of a quote (missing from the first commit), at most one per code, with their XML and binary forms.
+// The A/B test codes of a quote, at most one per code, with their XML and binary forms.
 using System;
 using System.Collections.Generic;
 using System.Linq;

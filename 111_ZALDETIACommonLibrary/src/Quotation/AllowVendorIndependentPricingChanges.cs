@@ -1,4 +1,4 @@
-// When the vendor-independent pricing of a line item master may change (missing from the first commit).
+// When the vendor-independent pricing of a line item master may change.
 namespace ZALDETIA.CommonLibrary.Quotation
 {
     public enum AllowVendorIndependentPricingChanges

@@ -1,4 +1,4 @@
-// How a charge's price is given (missing from the first commit): a flat amount (the default) or a fraction of the total.
+// How a charge's price is given: a flat amount (the default) or a fraction of the total.
 namespace ZALDETIA.CommonLibrary.Quotation
 {
     public enum ChargePriceType

@@ -1,4 +1,4 @@
-// The configuration status of a line (missing from the first commit); stored as its number.
+// The configuration status of a line; stored as its number.
 namespace ZALDETIA.CommonLibrary
 {
     public enum ConfigurationStatus

@@ -1,4 +1,4 @@
-// Which configurator class loads a line or a test (missing from the first commit); the primary one is the default.
+// Which configurator class loads a line or a test; the primary one is the default.
 namespace ZALDETIA.CommonLibrary
 {
     public enum ConfiguratorClasses

@@ -1,5 +1,5 @@
-// The configurator types of the Configurators table (missing from the first commit): the numbers are the table's,
-// as the autoloader's copy of this list has them; the further names the quote code uses are the same types by another name, or new ones.
+// The configurator types of the Configurators table: the numbers are the table's, as the autoloader's copy of this list
+// has them; the further names the quote code uses are the same types by another name, or new ones.
 namespace ZALDETIA.CommonLibrary
 {
     public enum ConfiguratorTypes

@@ -1,4 +1,4 @@
-// The customer pricing options of a line (missing from the first commit): flags, tested with &.
+// The customer pricing options of a line: flags, tested with &.
 using System;
 
 namespace ZALDETIA.CommonLibrary.Quotation

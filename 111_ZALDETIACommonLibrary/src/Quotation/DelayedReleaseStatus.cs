@@ -1,4 +1,4 @@
-// The delayed release status of a line (missing from the first commit); a new line is released at once.
+// The delayed release status of a line; a new line is released at once.
 namespace ZALDETIA.CommonLibrary.Quotation
 {
     public enum DelayedReleaseStatus

@@ -1,6 +1,6 @@
-// What becomes of a vendor line's vendor-independent (dealer-set) pricing when the vendor quote is edited or merged back
-// (missing from the first commit; written from its callers: the reset prompt and preference, the edit requests and the
-// dealer/vendor merge). Names that the callers use for the same choice stand as aliases.
+// What becomes of a vendor line's vendor-independent (dealer-set) pricing when the vendor quote is edited or merged
+// back (used by the reset prompt and preference, the edit requests and the dealer/vendor merge). Names that the callers
+// use for the same choice stand as aliases.
 namespace ZALDETIA.CommonLibrary
 {
     public enum IndependentPricingOptions

@@ -1,4 +1,4 @@
-// How a line item master was first configured (missing from the first commit); kept only as the stored number.
+// How a line item master was first configured; kept only as the stored number.
 namespace ZALDETIA.CommonLibrary.Quotation
 {
     public enum InitialConfigurationMethods

@@ -1,4 +1,4 @@
-// What an installation charge covers (missing from the first commit); stored as its number.
+// What an installation charge covers; stored as its number.
 namespace ZALDETIA.CommonLibrary
 {
     public enum InstallationChargeTypes

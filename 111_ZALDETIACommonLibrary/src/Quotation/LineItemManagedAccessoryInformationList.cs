@@ -1,4 +1,4 @@
-// The managed accessory information of a line (missing from the first commit).
+// The managed accessory information of a line.
 namespace ZALDETIA.CommonLibrary
 {
     public class LineItemManagedAccessoryInformationList : WELLERIABinarySerializationList<LineItemManagedAccessoryInformation>

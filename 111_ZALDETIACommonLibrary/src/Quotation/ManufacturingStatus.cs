@@ -1,5 +1,5 @@
-// ManufacturingStatus: missing from the first commit; written from its callers. The values of a line item's
-// ManufacturingStatus number (an int on clsLineItem): 0 none yet, 2 manufactured (the line item control shows 2 so).
+// ManufacturingStatus: the values of a line item's ManufacturingStatus number (an int on clsLineItem): 0 none yet, 2
+// manufactured (the line item control shows 2 so).
 namespace ZALDETIA.CommonLibrary.Quotation
 {
     public enum ManufacturingStatus

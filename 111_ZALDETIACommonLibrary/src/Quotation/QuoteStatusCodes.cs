@@ -1,5 +1,5 @@
-// The status code constants of the quote (missing from the first commit; class Quote, named as the callers name it):
-// acIGNORE marks a PO status code as not yet set, below the real codes, which start at 0.
+// The status code constants of the quote (class Quote, named as the callers name it): acIGNORE marks a PO status code
+// as not yet set, below the real codes, which start at 0.
 namespace ZALDETIA.CommonLibrary.Quotation
 {
     public static class Quote

@@ -1,4 +1,4 @@
-// A quote's workflow (missing from the first commit): its workflow ID, its tasks and the links between them.
+// A quote's workflow: its workflow ID, its tasks and the links between them.
 using System;
 using System.Text;
 using System.Xml;

@@ -1,5 +1,5 @@
-// Compresses the stored XML and data blobs (missing from the first commit): each is one entry of a zip archive
-// (DotNetZip). Text goes in as UTF-8 with its byte order mark; text without the mark is read in the default encoding.
+// Compresses the stored XML and data blobs: each is one entry of a zip archive (DotNetZip). Text goes in as UTF-8 with
+// its byte order mark; text without the mark is read in the default encoding.
 using System.IO;
 using CompressionMode = System.IO.Compression.CompressionMode;
 using GZipStream = System.IO.Compression.GZipStream;

@@ -1,5 +1,5 @@
 // IntegrationLogSearchResult: an integration log entry as a search lists it, with the source's name and the quote's
-// number joined in; missing from the first commit; written from its callers (121 RemoteDataAccessSQL.IntegrationLogAndSecurity).
+// number joined in; used by 121 RemoteDataAccessSQL.IntegrationLogAndSecurity.
 namespace ZALDETIA.IntegrationLog
 {
     public class IntegrationLogSearchResult : IntegrationLog

@@ -1,4 +1,4 @@
-// IntegrationLogSource: missing from the first commit; written from its callers (055 ARemoteDataAccessSQL, 121).
+// IntegrationLogSource, used by 055 ARemoteDataAccessSQL and 121.
 namespace ZALDETIA.IntegrationLog
 {
     public class IntegrationLogSource

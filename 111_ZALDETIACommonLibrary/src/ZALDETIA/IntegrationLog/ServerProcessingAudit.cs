@@ -1,4 +1,4 @@
-// ServerProcessingAudit: missing from the first commit; written from its callers (055 ARemoteDataAccessSQL, 121).
+// ServerProcessingAudit, used by 055 ARemoteDataAccessSQL and 121.
 namespace ZALDETIA.IntegrationLog
 {
     public class ServerProcessingAudit
