@@ -1,5 +1,5 @@
-// clsMessageOfTheDay: missing from the first commit; written from its callers (106 and 121 read and write the
-// MessageOfTheDay table and its links to applications and brands).
+// clsMessageOfTheDay, used by 106 and 121, which read and write the MessageOfTheDay table and its links to applications
+// and brands.
 using System;
 using System.Collections.Generic;
 

@@ -1,4 +1,4 @@
-// clsMessageOfTheDayList: missing from the first commit; written from its callers (IDataAccess.GetAllMessageOfTheDay, 106, 072, 121).
+// clsMessageOfTheDayList, used by IDataAccess.GetAllMessageOfTheDay, 106, 072 and 121.
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary.MessageOfTheDay

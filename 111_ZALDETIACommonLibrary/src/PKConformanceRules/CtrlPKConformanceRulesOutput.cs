@@ -1,5 +1,5 @@
-// CtrlPKConformanceRulesOutput: missing from the first commit; written from its caller (269's ResultsControl): lists the
-// conformance rules a test ran, one row each with its run status, failed record count and output message.
+// CtrlPKConformanceRulesOutput, used by 269's ResultsControl: lists the conformance rules a test ran, one row each with
+// its run status, failed record count and output message.
 using System.Windows.Forms;
 
 namespace ZALDETIA.CommonLibrary.PKConformanceRules

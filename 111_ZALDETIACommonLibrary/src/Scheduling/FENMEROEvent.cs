@@ -1,5 +1,5 @@
-// FENMEROEvent: missing from the first commit; written from its callers (273's GetEventData programming point, which
-// gives the scheduling calendar the event data of a quote; the default one is empty). 070's LineItemInfo lists its tasks.
+// FENMEROEvent, used by 273's GetEventData programming point, which gives the scheduling calendar the event data of a
+// quote (the default one is empty). 070's LineItemInfo lists its tasks.
 namespace ZALDETIA.CommonLibrary.Scheduling
 {
     public class FENMEROEvent

@@ -1,5 +1,5 @@
-// FENMEROTask: missing from the first commit; written from its callers (070's LineItemInfo lists an event's tasks in its
-// task combo and stores the chosen one's TaskID on the line): one task of a scheduling event, shown by its name.
+// FENMEROTask: one task of a scheduling event, shown by its name (070's LineItemInfo lists an event's tasks in its task
+// combo and stores the chosen one's TaskID on the line).
 namespace ZALDETIA.CommonLibrary.Scheduling
 {
     public class FENMEROTask

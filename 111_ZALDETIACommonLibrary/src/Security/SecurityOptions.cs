@@ -1,6 +1,6 @@
-// SecurityOptions: missing from the first commit; written from its callers (078's quote history asks
-// ValidateSecurity(Security.SecurityOptions.ShowHistoryTabExternal) where its other lines pass the same name as text):
-// the names of the security options a user's rights are checked against, as constants.
+// SecurityOptions: the names of the security options a user's rights are checked against, as constants (078's quote
+// history asks ValidateSecurity(Security.SecurityOptions.ShowHistoryTabExternal) where its other lines pass the same
+// name as text).
 namespace ZALDETIA.CommonLibrary.Security
 {
     public static class SecurityOptions

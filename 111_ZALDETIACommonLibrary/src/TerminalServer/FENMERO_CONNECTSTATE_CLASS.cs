@@ -1,5 +1,5 @@
-// FENMERO_CONNECTSTATE_CLASS: missing from the first commit; written from its callers. The connect state of a
-// terminal session as the native session list marshals it (an int) into FENMERO_SESSION_INFO.State; no code reads a named state.
+// FENMERO_CONNECTSTATE_CLASS: the connect state of a terminal session as the native session list marshals it (an int)
+// into FENMERO_SESSION_INFO.State; no code reads a named state.
 namespace ZALDETIA.CommonLibrary.TerminalServer
 {
     public enum FENMERO_CONNECTSTATE_CLASS

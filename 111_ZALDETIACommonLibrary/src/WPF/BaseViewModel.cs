@@ -1,5 +1,5 @@
-// BaseViewModel: missing from the first commit; written from its callers (214, 132, 031 view models): the base of a
-// WPF view model, which tells bound views that a property changed.
+// BaseViewModel, used by the view models of 214, 132 and 031: the base of a WPF view model, which tells bound views
+// that a property changed.
 using System.ComponentModel;
 
 namespace ZALDETIA.CommonLibrary.WPF

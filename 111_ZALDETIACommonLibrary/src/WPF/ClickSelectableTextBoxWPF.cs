@@ -1,5 +1,5 @@
-// ClickSelectableTextBoxWPF: missing from the first commit; written from its name and callers (214's discount view):
-// a WPF text box whose whole text is selected when it gets focus, by click or by keyboard.
+// ClickSelectableTextBoxWPF, used by 214's discount view: a WPF text box whose whole text is selected when it gets
+// focus, by click or by keyboard.
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Input;

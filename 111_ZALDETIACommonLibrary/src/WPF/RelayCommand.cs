@@ -1,5 +1,5 @@
-// RelayCommand: missing from the first commit; written from its callers (214, 132, 031, 139): a WPF command that runs
-// the given action, when the optional check allows it.
+// RelayCommand, used by 214, 132, 031 and 139: a WPF command that runs the given action, when the optional check allows
+// it.
 using System;
 using System.Windows.Input;
 

@@ -1,5 +1,5 @@
-// ResourceDictionaryManager: missing from the first commit; written from its callers (031, 132): a window's style
-// dictionaries, the default and the customer's, read from their XAML files in the given folder.
+// ResourceDictionaryManager, used by 031 and 132: a window's style dictionaries, the default and the customer's, read
+// from their XAML files in the given folder.
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.IO;

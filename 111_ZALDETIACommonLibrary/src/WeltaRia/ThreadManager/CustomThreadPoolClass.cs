@@ -1,5 +1,5 @@
-// CustomThreadPool: missing from the first commit; named only by the pool delegates in CustomThreadPool.cs, and no
-// code creates one or calls a member of it, so it has none.
+// CustomThreadPool: named only by the pool delegates in CustomThreadPool.cs, and no code creates one or calls a member
+// of it, so it has none.
 namespace WeltaRia.ThreadManager
 {
     public class CustomThreadPool

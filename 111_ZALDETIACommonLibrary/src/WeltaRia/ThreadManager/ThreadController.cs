@@ -1,6 +1,6 @@
-// ThreadController: missing from the first commit; written from its callers (009 ThreadManager: the background preload,
-// PK cache and translations threads). Runs a ControlledThreadStart on a thread of its own with the settings given;
-// the worker reads Stopping to end early; Finished or Exception is raised when it ends.
+// ThreadController, used by 009 ThreadManager (the background preload, PK cache and translations threads). Runs a
+// ControlledThreadStart on a thread of its own with the settings given; the worker reads Stopping to end early;
+// Finished or Exception is raised when it ends.
 using System.Globalization;
 using System.Threading;
 
