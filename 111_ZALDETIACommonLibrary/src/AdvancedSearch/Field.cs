@@ -1,4 +1,4 @@
-// Field: missing from the first commit; one search criterion or result column of a quote search (BaseAdvancedSearch,
+// Field: one search criterion or result column of a quote search (BaseAdvancedSearch,
 // BaseAdvancedLineItemSearch build them; the search screens show them; FieldCollection carries them to the server).
 using System;
 using System.Xml.Serialization;

@@ -1,6 +1,6 @@
-// FieldCollection: missing from the first commit; written from its callers: the fields of a quote search (criteria or
-// result columns, in a configured order) that BaseAdvancedSearch fills and 072's DoAdvanceSearchBinary2 sends as XML,
-// or its bytes to binary-capable servers; one row of a SearchResult.
+// FieldCollection: the fields of a quote search (criteria or result columns, in a configured order) that
+// BaseAdvancedSearch fills and 072's DoAdvanceSearchBinary2 sends as XML, or its bytes to binary-capable servers; one
+// row of a SearchResult.
 using System.Collections.Generic;
 using System.Text;
 using System.Xml.Serialization;

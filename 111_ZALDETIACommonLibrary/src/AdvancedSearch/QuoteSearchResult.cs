@@ -1,4 +1,4 @@
-// QuoteSearchResult: missing from the first commit; written from its callers (055 ARemoteDataAccessSQL, 121).
+// QuoteSearchResult, used by 055 ARemoteDataAccessSQL and 121.
 using ZALDETIA.CommonLibrary.Quotation;
 namespace ZALDETIA.CommonLibrary.AdvancedSearch
 {

@@ -1,4 +1,4 @@
-// QuoteSearchResultList: missing from the first commit; written from its callers (055 ARemoteDataAccessSQL, 121).
+// QuoteSearchResultList, used by 055 ARemoteDataAccessSQL and 121.
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary.AdvancedSearch

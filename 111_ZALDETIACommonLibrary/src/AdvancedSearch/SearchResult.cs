@@ -1,4 +1,4 @@
-// SearchResult, FieldCollectionList: missing from the first commit; the rows a quote search returns (one FieldCollection a quote), built
+// SearchResult, FieldCollectionList: the rows a quote search returns (one FieldCollection a quote), built
 // by BaseAdvancedSearch or read from the quote service's bytes.
 using System.Collections.Generic;
 using WeltaRia.WebCommon;

@@ -1,5 +1,5 @@
-// SqlParameterInfo: a parameter of an advanced search's SQL (name, type, value); missing from the first commit;
-// written from its callers (121 RemoteDataAccessSQL.QuoteSearch via SqlSearchParameters.SqlParameters).
+// SqlParameterInfo: a parameter of an advanced search's SQL (name, type, value), used by 121
+// RemoteDataAccessSQL.QuoteSearch via SqlSearchParameters.SqlParameters.
 using System.Data;
 
 namespace ZALDETIA.CommonLibrary.AdvancedSearch

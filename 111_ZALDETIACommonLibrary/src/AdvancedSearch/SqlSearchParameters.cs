@@ -1,4 +1,4 @@
-// SqlSearchParameters: missing from the first commit; written from its callers (055 ARemoteDataAccessSQL, 121).
+// SqlSearchParameters, used by 055 ARemoteDataAccessSQL and 121.
 namespace ZALDETIA.CommonLibrary.AdvancedSearch
 {
     public class SqlSearchParameters
