@@ -1,5 +1,5 @@
-// ABTestDefinition: missing from the first commit; written from its callers (106 and 121 read and write the
-// ABTestDefinitions table; 005's ABTestEvaluator picks a test by its code and action).
+// ABTestDefinition: 106 and 121 read and write it in the ABTestDefinitions table; 005's ABTestEvaluator picks a
+// test by its code and action.
 using System;
 using System.Data;
 

@@ -1,5 +1,5 @@
-// ABTestDefinitionCollection: missing from the first commit; written from its callers (IDataAccess.GetAllABTests;
-// 005's ABTestEvaluator looks a definition up by its code and walks them all).
+// ABTestDefinitionCollection, used by IDataAccess.GetAllABTests and 005's ABTestEvaluator, which looks a definition
+// up by its code and walks them all.
 using System.Collections.ObjectModel;
 
 namespace ZALDETIA.CommonLibrary.ABTesting

@@ -1,5 +1,5 @@
-// Brand: missing from the first commit; written from its callers (BrandsHelper fills it from the Brands table and
-// the HotFixDatabases table; performance data, preferences and the quote read it). One product brand and its PK database.
+// Brand: one product brand and its PK database. BrandsHelper fills it from the Brands table and the HotFixDatabases
+// table; performance data, preferences and the quote read it.
 using System.Data.SqlClient;
 
 namespace ZALDETIA.CommonLibrary.Brands

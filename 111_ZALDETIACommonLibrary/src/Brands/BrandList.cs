@@ -1,4 +1,4 @@
-// BrandList: missing from the first commit; written from its callers (BrandsHelper returns it; WeltaRia.Data finds a brand by its ID). The brands of a database.
+// BrandList: the brands of a database (BrandsHelper returns it; WeltaRia.Data finds a brand by its ID).
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary.Brands

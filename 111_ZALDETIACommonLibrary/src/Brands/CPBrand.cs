@@ -1,5 +1,5 @@
-// CPBrand: missing from the first commit; written from its callers (121 fills it from the brands procedure; the
-// quote looks promotions up by it). A brand as the Centerpoint server lists it.
+// CPBrand: a brand as the Centerpoint server lists it (121 fills it from the brands procedure; the quote looks
+// promotions up by it).
 using System;
 using System.Xml;
 

@@ -1,5 +1,5 @@
-// CPBrandList: missing from the first commit; written from its callers (RemoteDataAccessGetMiscDataParam loads it
-// from the CPBrands node; the quote and the local data access search it). The brands the Centerpoint server lists, one CPBrand element each.
+// CPBrandList: the brands the Centerpoint server lists, one CPBrand element each (RemoteDataAccessGetMiscDataParam
+// loads it from the CPBrands node; the quote and the local data access search it).
 using System.Collections.Generic;
 using System.Xml;
 

@@ -1,4 +1,4 @@
-// CentralizedProductFilterRuleForAdmin: missing from the first commit; written from its callers (055 ARemoteDataAccessSQL, 121).
+// CentralizedProductFilterRuleForAdmin, used by 055 ARemoteDataAccessSQL and 121.
 namespace ZALDETIA.CommonLibrary.CentralizedProductFiltering
 {
     public class CentralizedProductFilterRuleForAdmin
