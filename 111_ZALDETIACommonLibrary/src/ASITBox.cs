@@ -1,5 +1,5 @@
-// ASITBox: missing from the first commit; written from its callers (005, 009, 054, 078, 154, 168, 269): runs a worker thread
-// behind the modal ZALDETIAThreadBox, which starts it on Load and closes when it ends.
+// ASITBox, used by 005, 009, 054, 078, 154, 168 and 269: runs a worker thread behind the modal ZALDETIAThreadBox,
+// which starts it on Load and closes when it ends.
 using System.Threading;
 using System.Windows.Forms;
 

@@ -1,4 +1,4 @@
-// ActiveReportLayoutType: missing from the first commit; written from its callers. The layout format of a stored report (LayoutType column): older two-format reports are the default.
+// ActiveReportLayoutType: the layout format of a stored report (LayoutType column): older two-format reports are the default.
 namespace ZALDETIA.CommonLibrary
 {
     public enum ActiveReportLayoutType

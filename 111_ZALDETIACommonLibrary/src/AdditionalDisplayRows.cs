@@ -1,5 +1,5 @@
-// AdditionalDisplayRows: missing from the first commit; written from its callers (273's line item hover text
-// parameters and the line item display control: which extra promotional row of a line a value is shown in).
+// AdditionalDisplayRows: which extra promotional row of a line a value is shown in (used by 273's line item hover
+// text parameters and the line item display control).
 namespace ZALDETIA.CommonLibrary
 {
     public enum AdditionalDisplayRows

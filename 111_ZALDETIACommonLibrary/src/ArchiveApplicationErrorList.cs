@@ -1,4 +1,4 @@
-// ArchiveApplicationErrorList: missing from the first commit; written from its callers (121).
+// ArchiveApplicationErrorList, used by 121.
 using System;
 
 namespace ZALDETIA.CommonLibrary

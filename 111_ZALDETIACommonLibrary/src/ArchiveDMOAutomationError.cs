@@ -1,4 +1,4 @@
-// ArchiveDMOAutomationError: missing from the first commit; written from its callers (121 GetArchive... reads a row of the archive log into it).
+// ArchiveDMOAutomationError: 121 GetArchive... reads a row of the archive log into it.
 using System;
 using WeltaRia.WebCommon;
 

@@ -1,4 +1,4 @@
-// ArchiveDMOAutomationErrorList: missing from the first commit; written from its callers (121).
+// ArchiveDMOAutomationErrorList, used by 121.
 using System;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,4 +1,4 @@
-// ArchiveLogViewSource: missing from the first commit; written from its callers (121 GetSqlConnection(source), 009 log forms).
+// ArchiveLogViewSource, used by 121 GetSqlConnection(source) and 009 log forms.
 namespace ZALDETIA.CommonLibrary
 {
     /// <summary>The database whose logs an archive log view reads.</summary>

@@ -1,6 +1,6 @@
-// AssessmentFormFinishStatus: missing from the first commit; written from its callers (009 Form1.ProjectControlEvents sets it when the
-// assessment form closes, 078 MasterControlQoute reads it). SaveAndClose and JustClose are what 009 names Finished
-// (the quote is saved) and Canceled (the quote is redisplayed, left dirty).
+// AssessmentFormFinishStatus: 009 Form1.ProjectControlEvents sets it when the assessment form closes, 078
+// MasterControlQoute reads it. SaveAndClose and JustClose are what 009 names Finished (the quote is saved) and
+// Canceled (the quote is redisplayed, left dirty).
 namespace ZALDETIA.CommonLibrary
 {
     public enum AssessmentFormFinishStatus

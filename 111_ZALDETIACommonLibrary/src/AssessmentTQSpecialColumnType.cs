@@ -1,4 +1,4 @@
-// AssessmentTQSpecialColumnType: missing from the first commit; written from its callers. A column of the assessment grid that is filled by code rather than by a question.
+// AssessmentTQSpecialColumnType: a column of the assessment grid that is filled by code rather than by a question.
 namespace ZALDETIA.CommonLibrary
 {
     public enum AssessmentTQSpecialColumnType

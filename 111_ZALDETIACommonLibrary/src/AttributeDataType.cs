@@ -1,4 +1,4 @@
-// AttributeDataType: missing from the first commit; written from its callers. What an attribute display record holds; stored as its integer in the display XML.
+// AttributeDataType: what an attribute display record holds; stored as its integer in the display XML.
 namespace ZALDETIA.CommonLibrary
 {
     public enum AttributeDataType

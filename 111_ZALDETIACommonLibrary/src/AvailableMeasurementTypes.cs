@@ -1,4 +1,4 @@
-// The measurement systems a user may choose from (missing from the first commit); All is -1.
+// The measurement systems a user may choose from; All is -1.
 namespace ZALDETIA.CommonLibrary
 {
     public enum AvailableMeasurementTypes

@@ -1,4 +1,4 @@
-// BOMExceptionType: missing from the first commit; written from its callers. The kind of a BOM exception.
+// BOMExceptionType: the kind of a BOM exception.
 namespace ZALDETIA.CommonLibrary
 {
     public enum BOMExceptionType

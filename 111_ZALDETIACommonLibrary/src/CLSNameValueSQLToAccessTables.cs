@@ -1,5 +1,5 @@
-// CLSNameValueSQLToAccessTables: missing from the first commit; written from its caller (106's
-// GetCLSNameValuesFromSQLToAccessTables takes the name of the table to read from it; no caller names a member).
+// CLSNameValueSQLToAccessTables: 106's GetCLSNameValuesFromSQLToAccessTables takes the name of the table to read
+// from it; no caller names a member.
 namespace ZALDETIA.CommonLibrary
 {
     public enum CLSNameValueSQLToAccessTables

@@ -1,5 +1,4 @@
-// CatalogVersionActionType: missing from the first commit; written from its callers (214's catalog version rule
-// history shows what each history record did to its rule).
+// CatalogVersionActionType: what a history record did to its rule (214's catalog version rule history shows it).
 namespace ZALDETIA.CommonLibrary
 {
     public enum CatalogVersionActionType

@@ -1,4 +1,4 @@
-// CenterpointProjectGridFields: missing from the first commit; written from its callers. The fields a project grid view can show.
+// CenterpointProjectGridFields: the fields a project grid view can show.
 namespace ZALDETIA.CommonLibrary
 {
     public enum CenterpointProjectGridFields

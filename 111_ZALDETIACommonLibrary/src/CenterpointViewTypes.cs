@@ -1,4 +1,4 @@
-// CenterpointViewTypes: missing from the first commit; written from its callers. The kinds of saved Centerpoint views; stored as its integer.
+// CenterpointViewTypes: the kinds of saved Centerpoint views; stored as its integer.
 namespace ZALDETIA.CommonLibrary
 {
     public enum CenterpointViewTypes

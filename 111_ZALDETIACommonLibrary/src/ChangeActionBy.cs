@@ -1,4 +1,4 @@
-// ChangeActionBy: missing from the first commit; written from its callers. Where a client grouping change was made; stored as its integer.
+// ChangeActionBy: where a client grouping change was made; stored as its integer.
 namespace ZALDETIA.CommonLibrary
 {
     public enum ChangeActionBy

@@ -1,5 +1,5 @@
 // ClientAddressToPKVendorClientAddress: one of a client's ship addresses mapped to the PK vendor's address for it;
-// missing from the first commit; written from its callers (121 RemoteDataAccessSQL.TrainingAndPKVendorClients, ClientToPKVendorClientData).
+// used by 121 RemoteDataAccessSQL.TrainingAndPKVendorClients and ClientToPKVendorClientData.
 using System;
 using System.Collections.Generic;
 

@@ -1,5 +1,4 @@
-// ClientFilter: missing from the first commit; written from its callers (IDataAccess.GetAllClients/GetClientsForUser,
-// 106 and 121 filter the client list by it).
+// ClientFilter: IDataAccess.GetAllClients/GetClientsForUser, 106 and 121 filter the client list by it.
 namespace ZALDETIA.CommonLibrary
 {
     public enum ClientFilter

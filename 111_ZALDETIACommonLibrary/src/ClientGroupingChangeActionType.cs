@@ -1,4 +1,4 @@
-// ClientGroupingChangeActionType: missing from the first commit; written from its callers. The changes one client grouping log entry records: bit flags, tested one by one with &.
+// ClientGroupingChangeActionType: the changes one client grouping log entry records: bit flags, tested one by one with &.
 using System;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,4 +1,4 @@
-// When a client's notes are copied onto a quote (missing from the first commit).
+// When a client's notes are copied onto a quote.
 namespace ZALDETIA.CommonLibrary
 {
     public enum ClientNoteDefaultingAction

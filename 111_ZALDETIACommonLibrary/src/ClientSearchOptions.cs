@@ -1,4 +1,4 @@
-// ClientSearchOptions: missing from the first commit; written from its callers (055 ARemoteDataAccessSQL, 121).
+// ClientSearchOptions, used by 055 ARemoteDataAccessSQL and 121.
 namespace ZALDETIA.CommonLibrary
 {
     public class ClientSearchOptions

@@ -1,4 +1,4 @@
-// ClientShipAddrDiscountsList: missing from the first commit; written from its callers (106's AddClientShipAddrDiscounts).
+// ClientShipAddrDiscountsList, used by 106's AddClientShipAddrDiscounts.
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary

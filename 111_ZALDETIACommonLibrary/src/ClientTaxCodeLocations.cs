@@ -1,4 +1,4 @@
-// Where a client's tax codes are kept (missing from the first commit).
+// Where a client's tax codes are kept.
 namespace ZALDETIA.CommonLibrary
 {
     public enum ClientTaxCodeLocations

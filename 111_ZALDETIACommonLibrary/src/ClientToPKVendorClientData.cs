@@ -1,4 +1,4 @@
-// ClientToPKVendorClientData: missing from the first commit; written from its callers (055 ARemoteDataAccessSQL, 121).
+// ClientToPKVendorClientData, used by 055 ARemoteDataAccessSQL and 121.
 namespace ZALDETIA.CommonLibrary
 {
     public class ClientToPKVendorClientData

@@ -1,4 +1,4 @@
-// ClientToPKVendorClientDataList: missing from the first commit; written from its callers (055 ARemoteDataAccessSQL, 121).
+// ClientToPKVendorClientDataList, used by 055 ARemoteDataAccessSQL and 121.
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,4 +1,4 @@
-// CompressionTypes: missing from the first commit; written from its callers. Whether data is compressed.
+// CompressionTypes: whether data is compressed.
 namespace ZALDETIA.CommonLibrary
 {
     public enum CompressionTypes

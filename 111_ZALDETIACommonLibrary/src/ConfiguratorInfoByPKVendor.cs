@@ -1,6 +1,6 @@
-// ConfiguratorInfoByPKVendor: missing from the first commit; written from its callers (092 CallConfigurator builds it
-// per PK vendor, 176 hands its serialization to 099's SetPKVendorConfiguratorData, 264/271 PartsConfigurator.Data read
-// ClientInfo and Discounts from it): a vendor's client, discounts and promotions, as XML like ClientInformationPassedToConfigurator.
+// ConfiguratorInfoByPKVendor: a vendor's client, discounts and promotions, as XML like ClientInformationPassedToConfigurator
+// (092 CallConfigurator builds it per PK vendor, 176 hands its serialization to 099's SetPKVendorConfiguratorData,
+// 264/271 PartsConfigurator.Data read ClientInfo and Discounts from it).
 using System.Text;
 using System.Xml;
 

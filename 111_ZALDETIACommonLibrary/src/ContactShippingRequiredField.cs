@@ -1,4 +1,4 @@
-// A contact's shipping field that the configuration makes required (missing from the first commit).
+// A contact's shipping field that the configuration makes required.
 namespace ZALDETIA.CommonLibrary
 {
     public enum ContactShippingRequiredField

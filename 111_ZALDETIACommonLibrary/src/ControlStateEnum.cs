@@ -1,4 +1,4 @@
-// How the configuration shows a field on a screen (missing from the first commit); the screens name each state several ways.
+// How the configuration shows a field on a screen; the screens name each state several ways.
 namespace ZALDETIA.CommonLibrary
 {
     public enum ControlStateEnum

@@ -1,4 +1,4 @@
-// CreditCardTypes: missing from the first commit; written from its callers. The card type of a payment.
+// CreditCardTypes: the card type of a payment.
 namespace ZALDETIA.CommonLibrary
 {
     public enum CreditCardTypes

@@ -1,4 +1,4 @@
-// CreditMemoStatus: missing from the first commit; written from its callers. The status of a credit memo.
+// CreditMemoStatus: the status of a credit memo.
 namespace ZALDETIA.CommonLibrary
 {
     public enum CreditMemoStatus

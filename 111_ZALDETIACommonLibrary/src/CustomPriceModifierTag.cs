@@ -1,5 +1,5 @@
-// CustomPriceModifierTag: missing from the first commit; written from its callers (Pricing.SaveCustomPriceMods keeps
-// one per line that has custom price modifiers). A line's id and its custom modifiers.
+// CustomPriceModifierTag: a line's id and its custom modifiers (Pricing.SaveCustomPriceMods keeps one per line that
+// has custom price modifiers).
 using System;
 using ZALDETIA.CommonLibrary.NameValue;
 

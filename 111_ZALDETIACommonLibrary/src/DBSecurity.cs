@@ -1,5 +1,5 @@
-// DBSecurity: missing from the first commit; written from its callers (BrandsHelper and 099 open a local PK database
-// with it). The password of a local brand database, as the local database factory keeps it for that kind of file.
+// DBSecurity: the password of a local brand database, as the local database factory keeps it for that kind of file
+// (BrandsHelper and 099 open a local PK database with it).
 using ZALDETIA.CommonLibrary.Brands;
 using ZALDETIA.LocalDataAccess;
 

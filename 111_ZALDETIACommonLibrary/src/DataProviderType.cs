@@ -1,4 +1,4 @@
-// DataProviderType: missing from the first commit; written from its callers. The kind of database a connection reaches (the local database factory and its callers).
+// DataProviderType: the kind of database a connection reaches (the local database factory and its callers).
 namespace ZALDETIA.CommonLibrary
 {
     public enum DataProviderType

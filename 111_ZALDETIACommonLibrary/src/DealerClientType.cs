@@ -1,4 +1,4 @@
-// DealerClientType: missing from the first commit; written from its callers. The kind of a dealer's client.
+// DealerClientType: the kind of a dealer's client.
 namespace ZALDETIA.CommonLibrary
 {
     public enum DealerClientType

@@ -1,4 +1,4 @@
-// DealerClientTypeFlags: missing from the first commit; written from its callers. A set of dealer client types (DealerClientTypeStatic tests one with &).
+// DealerClientTypeFlags: a set of dealer client types (DealerClientTypeStatic tests one with &).
 using System;
 
 namespace ZALDETIA.CommonLibrary

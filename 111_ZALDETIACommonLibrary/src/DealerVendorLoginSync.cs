@@ -1,4 +1,4 @@
-// DealerVendorLoginSync: missing from the first commit; written from its caller (106 writes it to the DealerVendors table).
+// DealerVendorLoginSync: 106 writes it to the DealerVendors table.
 using ZALDETIA.CommonLibrary.DealerVendor;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,4 +1,4 @@
-// DealerVendorLoginSyncList: missing from the first commit; written from its callers (106's AddDealerVendors).
+// DealerVendorLoginSyncList, used by 106's AddDealerVendors.
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary

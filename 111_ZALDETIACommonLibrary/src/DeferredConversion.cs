@@ -1,5 +1,5 @@
-// DeferredConversion: missing from the first commit; written from its callers (IDataAccess.HasDeferredConversionCompleted,
-// 106 and 121 look the value up as the ID of a DeferredConversionData row). Numbered as WeltaRia.Data's enum of that name.
+// DeferredConversion: IDataAccess.HasDeferredConversionCompleted, 106 and 121 look the value up as the ID of a
+// DeferredConversionData row. Numbered as WeltaRia.Data's enum of that name.
 namespace ZALDETIA.CommonLibrary
 {
     public enum DeferredConversion

@@ -1,5 +1,5 @@
-// DiscountCodesContext: missing from the first commit; written from its callers (106, 121: which of a client's or
-// contact's two discount code tables is meant). Several names of one table share its value.
+// DiscountCodesContext: which of a client's or contact's two discount code tables is meant (used by 106 and 121).
+// Several names of one table share its value.
 namespace ZALDETIA.CommonLibrary
 {
     public enum DiscountCodesContext

@@ -1,5 +1,5 @@
-// DiscountEffectiveDate: missing from the first commit; written from its callers (Discount keeps a list of them;
-// 121 reads them from the discount value periods). A discount percent and the dates it holds between.
+// DiscountEffectiveDate: a discount percent and the dates it holds between (Discount keeps a list of them; 121 reads
+// them from the discount value periods).
 using System;
 using System.Globalization;
 using System.Xml;

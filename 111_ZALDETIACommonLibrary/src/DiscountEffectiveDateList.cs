@@ -1,5 +1,5 @@
-// DiscountEffectiveDateList and its client and ship-to kinds: missing from the first commit; written from their
-// callers (Discount, ClientDiscount and ClientShipAddrDiscount write and read them inside their own XML and binary forms).
+// DiscountEffectiveDateList and its client and ship-to kinds: Discount, ClientDiscount and ClientShipAddrDiscount
+// write and read them inside their own XML and binary forms.
 using System;
 using System.Xml;
 

@@ -1,4 +1,4 @@
-// DiscountInfoList: missing from the first commit; written from its callers (QuoteSaveContainer (ClientInformationPassedToConfigurator for DiscountInfo)): the DiscountInfo records, in order, as a clsNamefValueList.
+// DiscountInfoList, used by QuoteSaveContainer (ClientInformationPassedToConfigurator for DiscountInfo): the DiscountInfo records, in order, as a clsNamefValueList.
 using System;
 using System.Xml;
 

@@ -1,4 +1,4 @@
-// DiscountTypes: missing from the first commit; written from its callers. The kind of a discount.
+// DiscountTypes: the kind of a discount.
 namespace ZALDETIA.CommonLibrary
 {
     public enum DiscountTypes

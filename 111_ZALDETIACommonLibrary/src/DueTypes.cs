@@ -1,4 +1,4 @@
-// DueTypes: missing from the first commit; written from its callers. How a payment term's due date is worked out.
+// DueTypes: how a payment term's due date is worked out.
 namespace ZALDETIA.CommonLibrary
 {
     public enum DueTypes

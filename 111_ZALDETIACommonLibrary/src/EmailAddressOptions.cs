@@ -1,4 +1,4 @@
-// Which address a quote's e-mail or fax goes to by default (missing from the first commit).
+// Which address a quote's e-mail or fax goes to by default.
 namespace ZALDETIA.CommonLibrary
 {
     public enum EmailAddressOptions

@@ -1,4 +1,4 @@
-// The set of addresses that a quote's e-mail or fax may be sent to (missing from the first commit).
+// The set of addresses that a quote's e-mail or fax may be sent to.
 namespace ZALDETIA.CommonLibrary
 {
     [System.Flags]

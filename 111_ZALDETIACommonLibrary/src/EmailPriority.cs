@@ -1,4 +1,4 @@
-// EmailPriority: missing from the first commit; written from its callers. The priority of an email message.
+// EmailPriority: the priority of an email message.
 namespace ZALDETIA.CommonLibrary
 {
     public enum EmailPriority

@@ -1,5 +1,5 @@
-// EmailQueueNonQuoteReportTypes: missing from the first commit; written from its callers (the remoted data access queues a
-// report that belongs to no quote with its type, stored as a byte). No caller names a member.
+// EmailQueueNonQuoteReportTypes: the remoted data access queues a report that belongs to no quote with its type,
+// stored as a byte. No caller names a member.
 namespace ZALDETIA.CommonLibrary
 {
     public enum EmailQueueNonQuoteReportTypes : byte

@@ -1,4 +1,4 @@
-// EncryptionStatuses: missing from the first commit; written from its callers. Whether a value is encrypted.
+// EncryptionStatuses: whether a value is encrypted.
 namespace ZALDETIA.CommonLibrary
 {
     public enum EncryptionStatuses

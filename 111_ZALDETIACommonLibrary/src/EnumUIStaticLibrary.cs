@@ -1,6 +1,6 @@
-// EnumUIStaticLibrary: missing from the first commit; written from its callers (view fields, limited actions, 214's
-// grouping history). The display name of an enum value: the resource "<EnumType>_<Value>" (as the resource names
-// CenterpointProjectGridFields_ClientName ... have it), else the value's own name.
+// EnumUIStaticLibrary (used by view fields, limited actions, 214's grouping history). The display name of an enum
+// value: the resource "<EnumType>_<Value>" (as the resource names CenterpointProjectGridFields_ClientName ... have
+// it), else the value's own name.
 using System;
 using System.Resources;
 

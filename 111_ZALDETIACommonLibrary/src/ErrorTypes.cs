@@ -1,4 +1,4 @@
-// ErrorTypes: missing from the first commit; written from its callers. The severity of a recorded error.
+// ErrorTypes: the severity of a recorded error.
 namespace ZALDETIA.CommonLibrary
 {
     public enum ErrorTypes

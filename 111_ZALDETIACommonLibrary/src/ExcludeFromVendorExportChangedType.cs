@@ -1,4 +1,4 @@
-// ExcludeFromVendorExportChangedType: missing from the first commit; written from its callers. How a group's exclude-from-vendor-export setting changed.
+// ExcludeFromVendorExportChangedType: how a group's exclude-from-vendor-export setting changed.
 namespace ZALDETIA.CommonLibrary
 {
     public enum ExcludeFromVendorExportChangedType

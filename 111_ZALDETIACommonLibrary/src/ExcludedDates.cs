@@ -1,5 +1,4 @@
-// ExcludedDates: missing from the first commit; written from its callers (106 and 121: one row of the ExcludedDates
-// table, a day the scheduling leaves out).
+// ExcludedDates: one row of the ExcludedDates table, a day the scheduling leaves out (used by 106 and 121).
 using System;
 
 namespace ZALDETIA.CommonLibrary

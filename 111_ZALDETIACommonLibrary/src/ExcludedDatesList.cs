@@ -1,4 +1,4 @@
-// ExcludedDatesList: missing from the first commit; written from its callers (IDataAccess.GetAllExcludedDates, 106, 121).
+// ExcludedDatesList, used by IDataAccess.GetAllExcludedDates, 106 and 121.
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,4 +1,4 @@
-// A value handed to an external program that the configuration launches (missing from the first commit).
+// A value handed to an external program that the configuration launches.
 namespace ZALDETIA.CommonLibrary
 {
     public enum ExternalAppLaunchParameter

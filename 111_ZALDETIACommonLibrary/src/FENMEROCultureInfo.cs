@@ -1,5 +1,5 @@
-// FENMEROCultureInfo: missing from the first commit; written from its callers (106 reads and writes the installed
-// languages, 029 lists them): a culture with whether it is a parent culture and the LCID of its parent.
+// FENMEROCultureInfo: a culture with whether it is a parent culture and the LCID of its parent (106 reads and writes
+// the installed languages, 029 lists them).
 using System.Globalization;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,5 +1,5 @@
-// FENMEROMessageBox: missing from the first commit; written from its callers (009, 078, 154, 233, 132): a message box
-// whose buttons the caller adds, each with its text, help text and the value Show returns when it is clicked.
+// FENMEROMessageBox, used by 009, 078, 154, 233 and 132: a message box whose buttons the caller adds, each with its
+// text, help text and the value Show returns when it is clicked.
 using System;
 using System.Collections.Generic;
 using System.Drawing;

@@ -1,6 +1,5 @@
-// Favorite: missing from the first commit; written from its callers (ImageHelpers draws its line item; 121 saves
-// and loads the user's favorites; 106 keeps them in the local Favorites table). A line item a user keeps, with the
-// size its picture is drawn at.
+// Favorite: a line item a user keeps, with the size its picture is drawn at (ImageHelpers draws its line item; 121
+// saves and loads the user's favorites; 106 keeps them in the local Favorites table).
 using System;
 using ZALDETIA.CommonLibrary.Quotation;
 

@@ -1,5 +1,4 @@
-// FavoriteActions: missing from the first commit; written from its callers (106 and 121: what is to be done with a
-// user's favorite when it is saved or synchronized).
+// FavoriteActions: what is to be done with a user's favorite when it is saved or synchronized (used by 106 and 121).
 namespace ZALDETIA.CommonLibrary
 {
     public enum FavoriteActions

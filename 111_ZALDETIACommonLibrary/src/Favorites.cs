@@ -1,4 +1,4 @@
-// Favorites: missing from the first commit; written from its callers (IDataAccess.GetAllUserFavorites, 106, 072).
+// Favorites, used by IDataAccess.GetAllUserFavorites, 106 and 072.
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,4 +1,4 @@
-// FaxDataSources: missing from the first commit; written from its callers. Where a fax queue entry's data comes from; stored as its integer.
+// FaxDataSources: where a fax queue entry's data comes from; stored as its integer.
 namespace ZALDETIA.CommonLibrary
 {
     public enum FaxDataSources

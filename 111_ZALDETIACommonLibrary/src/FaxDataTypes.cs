@@ -1,4 +1,4 @@
-// FaxDataTypes: missing from the first commit; written from its callers. The format of a fax queue entry's data; stored as its integer.
+// FaxDataTypes: the format of a fax queue entry's data; stored as its integer.
 namespace ZALDETIA.CommonLibrary
 {
     public enum FaxDataTypes

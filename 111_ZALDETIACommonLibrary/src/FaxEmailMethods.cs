@@ -1,4 +1,4 @@
-// FaxEmailMethods: missing from the first commit; written from its callers. How a fax queue entry is sent; stored as its integer.
+// FaxEmailMethods: how a fax queue entry is sent; stored as its integer.
 namespace ZALDETIA.CommonLibrary
 {
     public enum FaxEmailMethods

@@ -1,5 +1,5 @@
 // FaxMessageType, ContactReasonType: a fax queue entry's kind and contact reason, as the FaxQueue table's MessageType,
-// ParentType and ContactReason columns hold them; missing from the first commit; written from their callers (121 RemoteDataAccessSQL.FaxQueue).
+// ParentType and ContactReason columns hold them; used by 121 RemoteDataAccessSQL.FaxQueue.
 namespace ZALDETIA.CommonLibrary
 {
     public enum FaxMessageType

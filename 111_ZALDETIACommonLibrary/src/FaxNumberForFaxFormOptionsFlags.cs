@@ -1,6 +1,5 @@
-// FaxNumberForFaxFormOptionsFlags: missing from the first commit; written from its caller (the fax form tests the
-// configuration's FaxNumberToOptions against it bit by bit). Which fax numbers the fax form offers; the configuration's
-// default (1) offers the contacts' numbers.
+// FaxNumberForFaxFormOptionsFlags: which fax numbers the fax form offers (the fax form tests the configuration's
+// FaxNumberToOptions against it bit by bit); the configuration's default (1) offers the contacts' numbers.
 namespace ZALDETIA.CommonLibrary
 {
     [System.Flags]

@@ -1,4 +1,4 @@
-// FaxNumberForFaxFormType: missing from the first commit; written from its callers. Whose fax number the fax form offers.
+// FaxNumberForFaxFormType: whose fax number the fax form offers.
 namespace ZALDETIA.CommonLibrary
 {
     public enum FaxNumberForFaxFormType

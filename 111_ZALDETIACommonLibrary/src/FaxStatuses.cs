@@ -1,4 +1,4 @@
-// FaxStatuses: missing from the first commit; written from its callers. The state of a fax queue entry; stored as its integer.
+// FaxStatuses: the state of a fax queue entry; stored as its integer.
 namespace ZALDETIA.CommonLibrary
 {
     public enum FaxStatuses

@@ -1,4 +1,4 @@
-// GlobalChangeResult: missing from the first commit; written from its callers. The outcome of applying one global change; GlobalChangeResultStatic gives each its message.
+// GlobalChangeResult: the outcome of applying one global change; GlobalChangeResultStatic gives each its message.
 namespace ZALDETIA.CommonLibrary
 {
     public enum GlobalChangeResult

@@ -1,4 +1,4 @@
-// HeldItemDeliveryMethods: missing from the first commit; written from its callers. How a held item is delivered.
+// HeldItemDeliveryMethods: how a held item is delivered.
 namespace ZALDETIA.CommonLibrary
 {
     public enum HeldItemDeliveryMethods

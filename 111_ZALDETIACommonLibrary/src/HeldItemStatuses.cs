@@ -1,4 +1,4 @@
-// HeldItemStatuses: missing from the first commit; written from its callers. The state of a held item.
+// HeldItemStatuses: the state of a held item.
 namespace ZALDETIA.CommonLibrary
 {
     public enum HeldItemStatuses

@@ -1,5 +1,5 @@
-// IASIProgressCallback2: missing from the first commit; written from its callers. The progress display handed to a
-// login's worker steps (the splash's threaded dialog, which 171 casts it back to); the login thread reads Canceled.
+// IASIProgressCallback2: the progress display handed to a login's worker steps (the splash's threaded dialog, which
+// 171 casts it back to); the login thread reads Canceled.
 namespace ZALDETIA.CommonLibrary
 {
     public interface IASIProgressCallback2

@@ -1,5 +1,5 @@
-// IActiveReport: missing from the first commit; written from its callers. A stored report as the scheduler and
-// reporting parts read it (ActiveReport implements it, and 062's SchedulerActiveReport).
+// IActiveReport: a stored report as the scheduler and reporting parts read it (ActiveReport implements it, and 062's
+// SchedulerActiveReport).
 namespace ZALDETIA.CommonLibrary
 {
     public interface IActiveReport

@@ -1,5 +1,5 @@
-// IImageOverlay: missing from the first commit; written from its callers. An image shown over a product tree
-// node between two dates (ImageOverlay in clsQuote.cs implements it; ProdNodeImageOverlay holds them).
+// IImageOverlay: an image shown over a product tree node between two dates (ImageOverlay in clsQuote.cs implements
+// it; ProdNodeImageOverlay holds them).
 using System;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,5 +1,4 @@
-// IPCStatus: missing from the first commit; written from its callers. Whether another running copy of a program
-// answers (FENMEROProcess.CheckIPC).
+// IPCStatus: whether another running copy of a program answers (FENMEROProcess.CheckIPC).
 namespace ZALDETIA.CommonLibrary
 {
     public enum IPCStatus

@@ -1,5 +1,5 @@
-// IPkScriptHistory: missing from the first commit; written from its callers. An object that keeps a PK script
-// history (MultilevelBom, MultilevelBomList, MultilevelBomPartList, MultilevelBomInstructionList; the BOM viewer reads it).
+// IPkScriptHistory: an object that keeps a PK script history (MultilevelBom, MultilevelBomList, MultilevelBomPartList,
+// MultilevelBomInstructionList; the BOM viewer reads it).
 namespace ZALDETIA.CommonLibrary
 {
     public interface IPkScriptHistory

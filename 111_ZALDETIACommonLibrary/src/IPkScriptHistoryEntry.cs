@@ -1,5 +1,5 @@
-// IPkScriptHistoryEntry: missing from the first commit; written from its callers. One entry of a PK script
-// history (ScriptHistoryEntry implements it; PkScriptHistoryList holds them; the history viewer shows these fields).
+// IPkScriptHistoryEntry: one entry of a PK script history (ScriptHistoryEntry implements it; PkScriptHistoryList holds
+// them; the history viewer shows these fields).
 using System.Collections.Generic;
 using System.Xml;
 

@@ -1,5 +1,5 @@
-// IReleaseScreens: missing from the first commit; written from its callers (273's BeforeDisplayReleaseScreensFormInfo,
-// the release screens form that implements it, and the main window that initializes it before showing it).
+// IReleaseScreens, used by 273's BeforeDisplayReleaseScreensFormInfo, the release screens form that implements it, and
+// the main window that initializes it before showing it.
 namespace ZALDETIA.CommonLibrary
 {
     public interface IReleaseScreens
