@@ -1,5 +1,5 @@
-// ProjectControlTree: missing from the first commit; written from its callers (ProjectControl, Form1, ZALDETIAMultiSelectTreeView)
-// and ProjectControlTreeShared. The project list of a non-manufacturer user when the grid-based project tree is not chosen: a
+// ProjectControlTree, used by ProjectControl, Form1 and ZALDETIAMultiSelectTreeView; it uses ProjectControlTreeShared.
+// The project list of a non-manufacturer user when the grid-based project tree is not chosen: a
 // tree of the user's projects (those of the listed quotes and those the user made, kept in the preferences' ProjectsXML), their
 // quotes with the child quotes under their parents, and the download folders the configuration shows. The quotes are the ones
 // ProjectControlGrid lists and their actions are the grid's: the tree keeps the grid's rows (not shown), selects the rows of the

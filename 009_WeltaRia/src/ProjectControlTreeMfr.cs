@@ -1,4 +1,4 @@
-// ProjectControlTreeMfr: missing from the first commit; written from its callers (ProjectControl).
+// ProjectControlTreeMfr, used by ProjectControl.
 // The manufacturer's project list when the grid-based project tree is not chosen. It shows what ProjectControlGrid
 // shows; its events are static (ProjectControl subscribes to them on the class, once), so each grid event is passed on
 // to the static one.

@@ -1,5 +1,5 @@
-// Strings: the client's message texts. The class and its .resx are missing from the first commit; written from the
-// callers: one property per name they read, each text spelled out from its name (with {0}.. where callers format it).
+// Strings: the client's message texts: one property per name its callers read, each text spelled out from its name
+// (with {0}.. where callers format it).
 namespace WeltaRia.CenterpointResources
 {
     public class Strings

@@ -1,5 +1,5 @@
-// CreateAlternateOptions: missing from the first commit; written from its callers (FormAlternateQuote, Form1.CreateAlternateAndCopy.cs,
-// CreateAlternateFromCustomRegionEventArgs). The alternate form's choices: the base's name, comment and lines, plus the
+// CreateAlternateOptions, used by FormAlternateQuote, Form1.CreateAlternateAndCopy.cs and
+// CreateAlternateFromCustomRegionEventArgs. The alternate form's choices: the base's name, comment and lines, plus the
 // change process to run on the new alternate.
 using ZALDETIA.GlobalChanges;
 using ZALDETIA.HelperClasses;

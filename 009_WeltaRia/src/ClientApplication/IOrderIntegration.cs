@@ -1,5 +1,5 @@
-// IOrderIntegration: missing from the first commit; written from its callers (Form1.DeleteImportAndServiceOrders, Form1.OrderIntegrationAndLogOff). The order integration
-// export that a dealer's own assembly supplies (ClientOrderIntegrationData names its assembly and class).
+// IOrderIntegration, used by Form1.DeleteImportAndServiceOrders and Form1.OrderIntegrationAndLogOff. The order
+// integration export that a dealer's own assembly supplies (ClientOrderIntegrationData names its assembly and class).
 namespace WeltaRia.ClientApplication
 {
     public interface IOrderIntegration

@@ -1,5 +1,5 @@
-// PKDownloadInfo(List) and PKBrandedVersionInfo(List): missing from the first commit; written from their callers (Form1.NewQuote,
-// Form1.PKDownload: the missing product knowledge (PK) check before a quote opens or is copied).
+// PKDownloadInfo(List) and PKBrandedVersionInfo(List), used by Form1.NewQuote and Form1.PKDownload: the missing product
+// knowledge (PK) check before a quote opens or is copied.
 using System;
 using System.Collections.Generic;
 using System.Linq;

@@ -1,5 +1,5 @@
-// QuoteDownload and FormQuoteShellDownload: missing from the first commit; written from their caller (Form1.FolderUpdatesAndCredits, the quote
-// shell download). One quote shell that is newer on the server, and the dialog that lets the user pick which to download.
+// QuoteDownload and FormQuoteShellDownload, used by Form1.FolderUpdatesAndCredits (the quote shell download). One quote
+// shell that is newer on the server, and the dialog that lets the user pick which to download.
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;

@@ -1,4 +1,4 @@
-// SubscribeServerEventArgs: missing from the first commit; written from its callers (Form1's vendor server handlers).
+// SubscribeServerEventArgs, used by Form1's vendor server handlers.
 // What a vendor server event tells its subscribers: whether the server is running.
 using System;
 

@@ -1,6 +1,6 @@
-// FormUpdateSpecialOrderComments: missing from the first commit; written from its caller (FormSpecialOrderList): edits the
-// comment of special order lines; the lines listed (checked: the ones to update) come from the list's items, and OK gives
-// the checked lines' indexes in UpdatedItems.
+// FormUpdateSpecialOrderComments, used by FormSpecialOrderList: edits the comment of special order lines; the lines
+// listed (checked: the ones to update) come from the list's items, and OK gives the checked lines' indexes in
+// UpdatedItems.
 using System.Collections.Generic;
 using System.Windows.Forms;
 

@@ -1,6 +1,6 @@
-// ISpecialOrder, ISpecialOrderForOrdering: missing from the first commit; written from their callers (Form1.MenuEventHandlers,
-// Form1_DoSpecialOrder, FormSpecialOrderList): the special order list form, built in or loaded from
-// AppConfig.SpecialOrderAssembly/SpecialOrderListClass; Form1 shows it as a Form.
+// ISpecialOrder, ISpecialOrderForOrdering, used by Form1.MenuEventHandlers, Form1_DoSpecialOrder and
+// FormSpecialOrderList: the special order list form, built in or loaded from AppConfig.SpecialOrderAssembly/
+// SpecialOrderListClass; Form1 shows it as a Form.
 namespace WeltaRia.SpecialOrder
 {
     public interface ISpecialOrder

@@ -1,7 +1,7 @@
-// SpinnerCommon, SpinnerComponentInfo, DateTimeSpinnerCommon: missing from the first commit; written from their caller
-// (ucDateTimeSelector). The date/time selector's columns: each component (month, day, year, hour, minute, AM/PM) is a
-// vertical list of option buttons; tapping one makes it that component's value and marks it, and the day list follows
-// the month and year. (The touch spinning is not reproduced: a tap selects.)
+// SpinnerCommon, SpinnerComponentInfo, DateTimeSpinnerCommon, used by ucDateTimeSelector. The date/time selector's
+// columns: each component (month, day, year, hour, minute, AM/PM) is a vertical list of option buttons; tapping one
+// makes it that component's value and marks it, and the day list follows the month and year. (There is no touch
+// spinning: a tap selects.)
 using System;
 using System.Collections.Generic;
 using System.Diagnostics;

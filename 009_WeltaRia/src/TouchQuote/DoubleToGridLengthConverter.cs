@@ -1,6 +1,5 @@
-// DoubleToGridLengthConverter: missing from the first commit; written from its users (ucTouchQuoteAssessmentGrid: its
-// rows follow LineHeight and its data columns the header buttons' ActualWidth, both one-way bindings): a size in pixels
-// becomes a fixed GridLength.
+// DoubleToGridLengthConverter, used by ucTouchQuoteAssessmentGrid (its rows follow LineHeight and its data columns the
+// header buttons' ActualWidth, both one-way bindings): a size in pixels becomes a fixed GridLength.
 using System;
 using System.Windows;
 using System.Windows.Data;

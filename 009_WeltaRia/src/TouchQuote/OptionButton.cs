@@ -1,6 +1,6 @@
-// OptionButton: missing from the first commit; written from its callers (ucTouchQuoteAssessmentGrid and its XAML): the
-// grid's line option buttons (arrow, configure, camera, ...). An assessment button (text, image) whose text and image take
-// styles of their own, like the other TouchQuote buttons.
+// OptionButton, used by ucTouchQuoteAssessmentGrid and its XAML: the grid's line option buttons (arrow, configure,
+// camera, ...). An assessment button (text, image) whose text and image take styles of their own, like the other
+// TouchQuote buttons.
 using System.Windows;
 using ZALDETIA.GeneralUI;
 

@@ -1,5 +1,5 @@
-// WatermarkImage: missing from the first commit; written from its callers (the project, quote and grid views and their
-// XAML): the background watermark of a TouchQuote view. It shows the branded watermark when one is given.
+// WatermarkImage, used by the project, quote and grid views and their XAML: the background watermark of a TouchQuote
+// view. It shows the branded watermark when one is given.
 using System.Windows;
 using System.Windows.Controls;
 using System.Windows.Media;

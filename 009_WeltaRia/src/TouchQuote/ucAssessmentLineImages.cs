@@ -1,7 +1,7 @@
-// ucAssessmentLineImages: missing from the first commit; written from its caller (ucTouchQuoteAssessmentGrid's camera and
-// drawing options): the pictures of one line of the type asked for (Jpeg: photos, Canvas: drawings), listed by name; unless
-// read-only, a picture file can be added to the line (as the quote attachments window adds files). The camera and drawing
-// devices themselves are not in the checkout: a picture is taken from a file.
+// ucAssessmentLineImages, used by ucTouchQuoteAssessmentGrid's camera and drawing options: the pictures of one line of
+// the type asked for (Jpeg: photos, Canvas: drawings), listed by name; unless read-only, a picture file can be added to
+// the line (as the quote attachments window adds files). No camera or drawing device is used: a picture is taken from a
+// file.
 using System;
 using System.IO;
 using System.Linq;

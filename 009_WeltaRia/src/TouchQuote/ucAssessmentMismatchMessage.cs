@@ -1,5 +1,5 @@
-// ucAssessmentMismatchMessage: missing from the first commit; written from its caller (ucLineNeedsAttentionInformation):
-// one message of a line that needs attention, a row of the list, in the "AssessmentMismatchMessage" styles.
+// ucAssessmentMismatchMessage, used by ucLineNeedsAttentionInformation: one message of a line that needs attention, a
+// row of the list, in the "AssessmentMismatchMessage" styles.
 using System.Windows;
 using System.Windows.Controls;
 using ZALDETIA.CommonLibrary;

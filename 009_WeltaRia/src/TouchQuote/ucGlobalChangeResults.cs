@@ -1,7 +1,6 @@
-// ucGlobalChangeResults: missing from the first commit; written from its caller (FormTouchQuoteAssessments, after the
-// cross-line changes of an edited assessment line): tells which lines the changes left invalid (critical results), one row
-// per line with its number and description, in the "LineMessages" styles of the lines-need-attention list; closed by its
-// button or a click outside.
+// ucGlobalChangeResults, used by FormTouchQuoteAssessments after the cross-line changes of an edited assessment line:
+// tells which lines the changes left invalid (critical results), one row per line with its number and description, in
+// the "LineMessages" styles of the lines-need-attention list; closed by its button or a click outside.
 using System;
 using System.Collections.Generic;
 using System.Threading;

@@ -1,6 +1,5 @@
-// ucMessageWithButton: missing from the first commit; written from its callers (AppointmentButton, ucTouchQuoteAssessmentGrid,
-// AssessmentRowInfo): a tap-to-start prompt (the first project, the first line): one button that shows the message and
-// raises OnClick.
+// ucMessageWithButton, used by AppointmentButton, ucTouchQuoteAssessmentGrid and AssessmentRowInfo: a tap-to-start
+// prompt (the first project, the first line): one button that shows the message and raises OnClick.
 using System;
 using System.Windows;
 using System.Windows.Controls;

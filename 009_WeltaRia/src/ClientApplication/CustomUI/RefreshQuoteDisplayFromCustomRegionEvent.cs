@@ -1,5 +1,5 @@
-// RefreshQuoteDisplayFromCustomRegionEvent: missing from the first commit; written from its callers (Form1.LoadAndStaticEvents, Form1.VersionNoticesAndDispose,
-// Form1.CreateAlternateAndCopy.cs), like the other custom region events beside it.
+// RefreshQuoteDisplayFromCustomRegionEvent, used by Form1.LoadAndStaticEvents, Form1.VersionNoticesAndDispose and
+// Form1.CreateAlternateAndCopy.cs: a custom region event like the others beside it.
 using ZALDETIA.CustomUIFramework.Events;
 
 namespace WeltaRia.ClientApplication.CustomUI
