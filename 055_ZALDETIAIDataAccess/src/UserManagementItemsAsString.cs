@@ -1,6 +1,5 @@
-// UserManagementItemsAsString: missing from the first commit; written from its callers (009's main window): the names of
-// the user-management security items, as clsUser.ValidateSecurity(string) takes them (the other parts pass the same
-// names as plain strings).
+// UserManagementItemsAsString, used by 009's main window: the names of the user-management security items, as
+// clsUser.ValidateSecurity(string) takes them (the other parts pass the same names as plain strings).
 namespace ZALDETIA.IDataAccess
 {
     public static class UserManagementItemsAsString
