@@ -1,5 +1,5 @@
 // The remote data access as the program holds it (clsApplicationObject.RemoteDataAccess and the parts it hands it to):
-// the members of RemoteDataAccess that those callers use. The first commit names it but declares it nowhere.
+// the members of RemoteDataAccess that those callers use.
 using System;
 using System.Collections;
 using System.Collections.Generic;

@@ -1,5 +1,5 @@
 // The web services the data access talks to and the versions of those that only it names (the Secure and
-// Autoloader services' versions stand in ZALDETIA.AutoloaderLib). The first commit names them but declares them nowhere.
+// Autoloader services' versions stand in ZALDETIA.AutoloaderLib).
 using System;
 using System.Linq;
 
