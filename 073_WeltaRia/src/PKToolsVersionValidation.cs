@@ -1,6 +1,6 @@
-// PKToolsVersionValidation: missing from the first commit; written from its callers in formUnitTest, whose brand list
-// checks that a PK database fits these PK tools before it is used. A database fits when its schema version (its DBSchema
-// table, read as the PK script generator reads it) is the newest one the tools know (the last DBSchemaVersions member).
+// PKToolsVersionValidation, used by formUnitTest, whose brand list checks that a PK database fits these PK tools before
+// it is used. A database fits when its schema version (its DBSchema table, read as the PK script generator reads it) is
+// the newest one the tools know (the last DBSchemaVersions member).
 using System;
 using System.Linq;
 using System.Windows.Forms;

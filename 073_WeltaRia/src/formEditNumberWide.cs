@@ -1,5 +1,5 @@
-// formEditNumberWide: missing from the first commit; written from its caller in formUnitTest (the Edit Number Wide
-// button): a dialog that shows a unit's number wide and gives back the one the user sets.
+// formEditNumberWide, used by formUnitTest (the Edit Number Wide button): a dialog that shows a unit's number wide and
+// gives back the one the user sets.
 using System.Windows.Forms;
 
 namespace WeltaRia

@@ -1,6 +1,6 @@
-// formReport: missing from the first commit; written from its caller in UnitTestProcess (the Report button): the units'
-// report XML (one WSID element each) joined under one root, laid out by the unit test WSID report and shown in the
-// generic report viewer, as 269's run shows its PK test report.
+// formReport, used by UnitTestProcess (the Report button): the units' report XML (one WSID element each) joined under
+// one root, laid out by the unit test WSID report and shown in the generic report viewer, as 269's run shows its PK
+// test report.
 using System;
 using System.Collections;
 using System.IO;
