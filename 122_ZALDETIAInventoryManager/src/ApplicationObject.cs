@@ -1,6 +1,5 @@
-// The inventory manager's application object (missing from the first commit; written from its callers: the part
-// converter here, and 135's schedule controls, which are handed one): the scheduler configuration it was set up with,
-// and the business logic the host hands in.
+// The inventory manager's application object (used by the part converter here, and by 135's schedule controls, which
+// are handed one): the scheduler configuration it was set up with, and the business logic the host hands in.
 using ZALDETIA.SchedulerNET;
 
 namespace ZALDETIA.InventoryManager
