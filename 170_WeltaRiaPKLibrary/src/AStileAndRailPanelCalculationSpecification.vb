@@ -43,7 +43,7 @@ Public MustInherit Class AStileAndRailPanelCalculationSpecification
         RegisteredInstances.Remove(Me)
     End Sub
 
-    ''' <summary>How the beading detail draws; Nothing draws it as the panel. Missing from the first commit.</summary>
+    ''' <summary>How the beading detail draws; Nothing draws it as the panel.</summary>
     Public Property BeadingDetailDrawingSettings As ADPDrawingSettings
 
     Public Property PanelPrefitOffsets() As OffsetSettings

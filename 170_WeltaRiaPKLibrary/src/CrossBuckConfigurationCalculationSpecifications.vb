@@ -51,7 +51,7 @@ Public Class CrossBuckConfigurationCalculationSpecifications
 
 #Region "Constructors"
 
-    ''' <summary>How the rails draw (copied onto each rail before it draws); Nothing keeps their own. Missing from the first commit.</summary>
+    ''' <summary>How the rails draw (copied onto each rail before it draws); Nothing keeps their own.</summary>
     Public Property RailDrawingSettings As ADPDrawingSettings
 
     Public Sub New(ByVal NewAssignedADP As AAdvacnedDrawingParametric)

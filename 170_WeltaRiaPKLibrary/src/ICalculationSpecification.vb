@@ -7,6 +7,6 @@ Public Interface ICalculationSpecification
     Sub CopyFromExisting(SourceObject As ACalculationSpecification)
     ReadOnly Property AssignedADP() As AAdvacnedDrawingParametric
     Property ParallelingRadiusDrawingType() As ACalculationSpecification.ParallelingRadiusDrawingTypes
-    ' Members its implementers implement (missing from the first commit's declaration).
+    ' Members its implementers implement.
 
 End Interface

@@ -125,7 +125,6 @@ Public Class StileAndRailStile
 
     ''' <summary>
     ''' Asks for the default face dimension when none is set (StileAndRailSlab calls it on its stiles and rails).
-    ''' Missing from the first commit; written from its callers.
     ''' </summary>
     Public Sub RequestDefaultFaceDimensionIfNotSet()
         If FaceDimension <= 0 Then OnDefaultPropertyRequested(ExtendedMeasurementTypes.FaceDimension)

@@ -32,7 +32,7 @@ Public Class StileAndRailWoodPanelCalculationSpecifications
 
 #Region "Properties"
 
-    ''' <summary>How the raised detail draws; Nothing draws it as the panel. Missing from the first commit.</summary>
+    ''' <summary>How the raised detail draws; Nothing draws it as the panel.</summary>
     Public Property RaisedDetailDrawingSettings As ADPDrawingSettings
 
     Public Property RaisedPanelOffsets() As Dictionary(Of Integer, OffsetSettings)
