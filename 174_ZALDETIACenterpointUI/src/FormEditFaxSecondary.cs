@@ -1,5 +1,5 @@
-// FormEditFaxSecondary: missing from the first commit; written from its caller (the fax form adds or edits one more
-// fax number or e-mail address). It is the one-line entry window FormNumberEntry under the fax form's names.
+// FormEditFaxSecondary, used by the fax form to add or edit one more fax number or e-mail address. It is the one-line
+// entry window FormNumberEntry under the fax form's names.
 using System.Drawing;
 
 namespace ZALDETIA.CenterpointUI

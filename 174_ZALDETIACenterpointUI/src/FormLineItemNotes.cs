@@ -1,5 +1,5 @@
-// FormLineItemNotes: missing from the first commit; written from its caller (the notes column of the selected quote
-// data grid opens it for one line). One box for each note the configuration shows at line level; OK writes the edited
+// FormLineItemNotes, used by the notes column of the selected quote data grid, which opens it for one line. One box
+// for each note the configuration shows at line level; OK writes the edited
 // notes back into the line's LINotes, in the form the quote's notes have (a root holding note1 to note6, each with its
 // text, lastmodifieddatetime and lastmodifiedusername), the form the history reads.
 using System;
