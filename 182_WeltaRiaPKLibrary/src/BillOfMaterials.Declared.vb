@@ -1,5 +1,4 @@
-' What the bill of materials library's files (110, 145, 182) name and no file of the first commit declares,
-' written from their callers.
+' What the bill of materials library's files (110, 145, 182) name and no other file declares.
 Imports System.Runtime.CompilerServices
 
 ''' <summary>
@@ -140,8 +139,8 @@ Public Class XmlUtilityClass
 End Class
 
 ''' <summary>
-''' The French names of question groups and questions that the French scripts look up. The mapping table is not in
-''' the first commit, so a name is looked up as it is written.
+''' The French names of question groups and questions that the French scripts look up. There is no mapping table, so
+''' a name is looked up as it is written.
 ''' </summary>
 Public Class CS_LanguageMappings
     Public Shared Function GetFrench(ByVal name As String) As String
