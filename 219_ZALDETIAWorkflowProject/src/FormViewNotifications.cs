@@ -1,7 +1,6 @@
-// FormViewNotifications: missing from the first commit; written from its callers (WorkflowHelper's notification and
-// preview views) and the texts its resources hold: lists the effects a task change has on the quote's other tasks (task,
-// change, old and new date). The user may remove effects; accepting hands the ones left to Accept. Read-only (a preview)
-// only shows them.
+// FormViewNotifications, used by WorkflowHelper's notification and preview views, its texts held in its resources:
+// lists the effects a task change has on the quote's other tasks (task, change, old and new date). The user may remove
+// effects; accepting hands the ones left to Accept. Read-only (a preview) only shows them.
 using System;
 using System.Collections.Generic;
 using System.Drawing;

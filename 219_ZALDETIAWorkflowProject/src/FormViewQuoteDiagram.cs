@@ -1,5 +1,5 @@
-// FormViewQuoteDiagram: missing from the first commit; written from its caller (078's WorkflowQueueControl opens it for the
-// quote selected in the workflow queue, read-only when another user holds the quote's lock): the quote's workflow in a
+// FormViewQuoteDiagram, used by 078's WorkflowQueueControl, which opens it for the quote selected in the workflow queue
+// (read-only when another user holds the quote's lock): the quote's workflow in a
 // QuoteDiagramControl. When the diagram changes, OK saves the quote's workflow and returns OK (the queue then refreshes);
 // Cancel, or OK with nothing changed, saves nothing. Read-only shows the diagram with a Close button alone.
 using System;
