@@ -1,5 +1,5 @@
-// The settings class that the web references read their addresses from (missing from the first commit); the
-// addresses point at this machine until the configuration file names the servers.
+// The settings class that the web references read their addresses from; the addresses point at this machine until
+// the configuration file names the servers.
 namespace ZALDETIA.AutoloaderLib.Properties {
 
     internal sealed partial class Settings : global::System.Configuration.ApplicationSettingsBase {

@@ -1,4 +1,4 @@
-// The BaseCamp web reference that AutoloaderWebDataAccess uses (missing from the first commit): the one call it makes.
+// The BaseCamp web reference that AutoloaderWebDataAccess uses: the one call it makes.
 namespace ZALDETIA.AutoloaderLib.sBaseCamp {
 
     [System.Web.Services.WebServiceBindingAttribute(Name="Service1Soap", Namespace="http://tempuri.org/")]
