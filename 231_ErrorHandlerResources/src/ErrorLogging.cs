@@ -1,6 +1,6 @@
-// ErrorLogging: missing from the first commit; written from its callers (the main program and the client log an error
-// they don't show: ErrorLogging.WriteToErrorLog(exception)). The error report that the error dialog shows, appended to
-// error.log in the application's folder.
+// ErrorLogging, used by the main program and the client to log an error they don't show
+// (ErrorLogging.WriteToErrorLog(exception)). The error report that the error dialog shows, appended to error.log in the
+// application's folder.
 using System;
 using System.IO;
 using System.Reflection;

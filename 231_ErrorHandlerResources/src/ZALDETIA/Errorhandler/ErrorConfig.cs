@@ -1,4 +1,4 @@
-// ErrorConfig: missing from the first commit; written from its caller (ErrorInformation reads the version file's name).
+// ErrorConfig, used by ErrorInformation, which reads the version file's name from it.
 namespace ZALDETIA.Errorhandler
 {
 	/// <summary>

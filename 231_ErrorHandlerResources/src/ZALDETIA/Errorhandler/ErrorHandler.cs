@@ -1,6 +1,6 @@
-// ErrorHandler: missing from the first commit; written from its callers (new ErrorHandler(ex), ShowDialog, Dispose; the
-// login sets ErrorHandler.UserID). The error dialog: the message, and below it the error report that ErrorInformation
-// gathers (exceptions, loaded assemblies, environment), for the user to copy.
+// ErrorHandler, used as new ErrorHandler(ex), ShowDialog, Dispose (the login sets ErrorHandler.UserID). The error
+// dialog: the message, and below it the error report that ErrorInformation gathers (exceptions, loaded assemblies,
+// environment), for the user to copy.
 using System;
 using System.Reflection;
 using System.Windows.Forms;

@@ -1,5 +1,5 @@
-// GeneralErrorInformation: missing from the first commit; written from its callers (ErrorInformation fills, writes and
-// reads it back as the other parts of an error report are).
+// GeneralErrorInformation, used by ErrorInformation, which fills, writes and reads it back as the other parts of an
+// error report are.
 using System;
 using System.Globalization;
 using System.Xml;
