@@ -1,7 +1,6 @@
 ''' <summary>
 ''' Where the window a sub unit is built from comes from; CreateLegacyWindowSubUnits hands Default to
 ''' DataAccess.GetWindow as the window id (0: the data layer's default window for the windowset and templates).
-''' Declared nowhere in the first commit: written from that caller.
 ''' </summary>
 Public Enum eDataSource As Integer
     [Default] = 0
