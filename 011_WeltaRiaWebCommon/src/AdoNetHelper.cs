@@ -1,4 +1,4 @@
-// Turns a DataSet into bytes and back for WrappedDataSet (missing from the first commit): its XML with the schema.
+// Turns a DataSet into bytes and back for WrappedDataSet: its XML with the schema.
 using System.Data;
 using System.IO;
 

@@ -1,5 +1,5 @@
-// BaseCampDealerIntegrationStrayInfoInput/Output: missing from the first commit; written from their callers (072's
-// GetBaseCampDealerIntegrationStrayInfo; 216 reads the names, tax values and client extra fields of the output).
+// BaseCampDealerIntegrationStrayInfoInput/Output, used by 072's GetBaseCampDealerIntegrationStrayInfo; 216 reads the
+// names, tax values and client extra fields of the output.
 using System;
 
 namespace WeltaRia.WebCommon

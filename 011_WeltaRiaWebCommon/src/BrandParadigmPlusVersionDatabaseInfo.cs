@@ -1,6 +1,6 @@
-// BrandParadigmPlusVersionDatabaseInfo: missing from the first commit; written from its callers (072's
-// RetrievePPDBBackendInfo sends it and loads the server's answer back into the same object; 096's line item options
-// look names up through it, or leave a request in it for the line's row; 216 fills those rows from the answer).
+// BrandParadigmPlusVersionDatabaseInfo: 072's RetrievePPDBBackendInfo sends it and loads the server's answer back into
+// the same object; 096's line item options look names up through it, or leave a request in it for the line's row; 216
+// fills those rows from the answer.
 using System;
 using System.Collections.Generic;
 using System.Data;

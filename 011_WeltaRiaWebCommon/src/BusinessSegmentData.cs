@@ -1,4 +1,4 @@
-// BusinessSegmentData: missing from the first commit; written from its callers (057 GetBusinessSegmentOptions).
+// BusinessSegmentData, used by 057 GetBusinessSegmentOptions.
 namespace WeltaRia.WebCommon
 {
     public class BusinessSegmentData

@@ -1,4 +1,4 @@
-// BusinessSegmentDataList: missing from the first commit; written from its callers (055 IUserManagementDataAccess, 057).
+// BusinessSegmentDataList, used by 055 IUserManagementDataAccess and 057.
 using System.Collections.Generic;
 
 namespace WeltaRia.WebCommon

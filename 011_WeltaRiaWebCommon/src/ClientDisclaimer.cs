@@ -1,4 +1,4 @@
-// ClientDisclaimer: missing from the first commit; written from its callers (106: a row of the ClientDisclaimers table).
+// ClientDisclaimer, used by 106: a row of the ClientDisclaimers table.
 using System;
 
 namespace WeltaRia.WebCommon

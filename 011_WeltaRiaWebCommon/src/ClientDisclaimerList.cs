@@ -1,4 +1,4 @@
-// ClientDisclaimerList: missing from the first commit; written from its callers (106's GetDisclaimersForUser and AddClientDisclaimers).
+// ClientDisclaimerList, used by 106's GetDisclaimersForUser and AddClientDisclaimers.
 using System.Collections.Generic;
 
 namespace WeltaRia.WebCommon

@@ -1,5 +1,5 @@
-// The configurator types of the Configurators table (missing from the first commit): 0 is the window and door
-// configurator whose brands carry PK versions (BrandVersions, SynchronizedPKBrandVersionInfo).
+// The configurator types of the Configurators table: 0 is the window and door configurator whose brands carry PK
+// versions (BrandVersions, SynchronizedPKBrandVersionInfo).
 namespace WeltaRia.WebCommon
 {
     public enum ConfiguratorType

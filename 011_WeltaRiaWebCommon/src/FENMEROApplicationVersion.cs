@@ -1,5 +1,5 @@
-// FENMEROApplicationVersion: missing from the first commit; written from its callers (005's clsApplicationObject, 216):
-// one application (its version file's name) and its version.
+// FENMEROApplicationVersion, used by 005's clsApplicationObject and 216: one application (its version file's name) and
+// its version.
 namespace WeltaRia.WebCommon
 {
     public class FENMEROApplicationVersion

@@ -1,6 +1,5 @@
-// FENMEROApplicationVersionDifferences: missing from the first commit; written from its callers (005's
-// NewApplicationVersionThread, 009): the applications whose version on the server differs from the one held here,
-// with the server's version.
+// FENMEROApplicationVersionDifferences, used by 005's NewApplicationVersionThread and 009: the applications whose
+// version on the server differs from the one held here, with the server's version.
 using System.Collections.Generic;
 
 namespace WeltaRia.WebCommon

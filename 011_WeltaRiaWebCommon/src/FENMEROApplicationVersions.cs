@@ -1,5 +1,5 @@
-// FENMEROApplicationVersions: missing from the first commit; written from its callers (072's ApplicationVersions: the
-// application versions the quote service reports, read from its XML).
+// FENMEROApplicationVersions, used by 072's ApplicationVersions: the application versions the quote service reports,
+// read from its XML.
 using System.Collections.Generic;
 
 namespace WeltaRia.WebCommon

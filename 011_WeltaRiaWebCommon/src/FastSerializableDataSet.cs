@@ -1,4 +1,4 @@
-// FastSerializableDataSet: missing from the first commit; written from its callers (055 ARemoteDataAccessSQL, 121): a DataSet the server hands back.
+// FastSerializableDataSet, used by 055 ARemoteDataAccessSQL and 121: a DataSet the server hands back.
 using System.Data;
 
 namespace WeltaRia.WebCommon

@@ -1,5 +1,5 @@
-// FastSerializableDataTable: missing from the first commit; written from its callers (121 RemotedDataAccessSQL.PrivateQuotesAndUsers/.PrivateTwoStepAndClientLocks):
-// a DataTable the server hands back, in the form FastSerializableDataSet uses (its XML with the schema).
+// FastSerializableDataTable, used by 121 RemotedDataAccessSQL.PrivateQuotesAndUsers/.PrivateTwoStepAndClientLocks: a
+// DataTable the server hands back, in the form FastSerializableDataSet uses (its XML with the schema).
 using System.Data;
 
 namespace WeltaRia.WebCommon

@@ -1,5 +1,5 @@
-// One row of a security group's limited actions, and their list (missing from the first commit; written from their
-// callers: the server fills them from its limited-action table, the client turns them into status rules).
+// One row of a security group's limited actions, and their list: the server fills them from its limited-action table,
+// the client turns them into status rules.
 using System;
 using System.Collections.Generic;
 

@@ -1,5 +1,4 @@
-// PKVendorStatus: missing from the first commit; written from its callers (106 sets a PKVendor's VendorStatus byte
-// from it; PKVendor counts 1 as active).
+// PKVendorStatus: 106 sets a PKVendor's VendorStatus byte from it; PKVendor counts 1 as active.
 namespace WeltaRia.WebCommon
 {
     public enum PKVendorStatus : byte

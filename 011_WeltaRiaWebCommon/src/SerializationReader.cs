@@ -1,4 +1,4 @@
-// The binary reader that matches SerializationWriter (missing from the first commit; written from its callers).
+// The binary reader that matches SerializationWriter.
 using System;
 using System.Collections.Generic;
 using System.Collections.Specialized;

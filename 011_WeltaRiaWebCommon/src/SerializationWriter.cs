@@ -1,4 +1,4 @@
-// The binary writer that the data classes share (missing from the first commit; written from its callers).
+// The binary writer that the data classes share.
 // Layout of a top-level stream: a 4-byte body length, then the body; nested objects write into their parent's body.
 using System;
 using System.Collections;

@@ -1,5 +1,5 @@
-// The client's session with the secure services (missing here from the first commit; the autoloader library keeps
-// its own twin in ZALDETIA.AutoloaderLib, whose behaviour this follows).
+// The client's session with the secure services (the autoloader library keeps its own twin in ZALDETIA.AutoloaderLib,
+// whose behaviour this follows).
 using System;
 using System.Text;
 using System.Xml;

@@ -1,4 +1,4 @@
-// WindowStoreData: missing from the first commit; written from its callers (057 GetWindowStoreOptions fills it from the WindowStores table).
+// WindowStoreData, used by 057 GetWindowStoreOptions, which fills it from the WindowStores table.
 namespace WeltaRia.WebCommon
 {
     public class WindowStoreData

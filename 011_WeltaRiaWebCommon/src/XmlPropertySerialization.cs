@@ -1,5 +1,5 @@
 // XmlPropertySerialization: the XML form (public properties) in which the client and the server exchange the lists and
-// settings objects written this session whose serialization the first commit lacks (072's RemoteDataAccess calls).
+// settings objects that have no serialization of their own (072's RemoteDataAccess calls).
 using System.Collections.Generic;
 using System.IO;
 using System.Text;

@@ -1,4 +1,4 @@
-// Asymmetric (RSA) key engine (missing from the first commit; written from its callers), on the framework's RSA.
+// Asymmetric (RSA) key engine, on the framework's RSA.
 using System;
 using System.Security.Cryptography;
 

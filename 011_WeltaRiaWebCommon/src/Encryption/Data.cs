@@ -1,4 +1,4 @@
-// Bytes handed to and from the encryption engines (missing from the first commit; written from its callers).
+// Bytes handed to and from the encryption engines.
 using System;
 using System.Text;
 

@@ -1,5 +1,5 @@
-// Hash engine (missing from the first commit; written from its callers and the provider settings in QuoteHashTypeStatic;
-// the user management and the data access hash a user's password with the user's salt).
+// Hash engine, with the provider settings in QuoteHashTypeStatic (the user management and the data access hash a
+// user's password with the user's salt).
 using System;
 using System.Security.Cryptography;
 using System.Text;

@@ -1,4 +1,4 @@
-// Symmetric encryption engine (missing from the first commit; written from its callers), on the framework's algorithms.
+// Symmetric encryption engine, on the framework's algorithms.
 using System;
 using System.IO;
 using System.Security.Cryptography;

@@ -1,5 +1,5 @@
-// UpdateUserUIConfigParams: missing from the first commit; written from its callers (106 and 072: a user's colors and
-// logos of the tablet quoting, at the level of the row they come from).
+// UpdateUserUIConfigParams, used by 106 and 072: a user's colors and logos of the tablet quoting, at the level of the
+// row they come from.
 using System;
 
 namespace ZALDETIA.WCF

@@ -1,5 +1,4 @@
-// WBCPresentation: missing from the first commit; written from its callers (106, 072, 121 and 009: a presentation
-// file of the tablet quoting).
+// WBCPresentation, used by 106, 072, 121 and 009: a presentation file of the tablet quoting.
 using System;
 using System.Collections.Generic;
 
