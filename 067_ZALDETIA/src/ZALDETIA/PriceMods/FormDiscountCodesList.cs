@@ -1,5 +1,5 @@
-// FormDiscountCodesList: missing from the first commit; written from its caller (009's main window, Tools menu): the
-// discount codes the data access holds, read-only.
+// FormDiscountCodesList, opened from 009's main window (Tools menu): the discount codes the data access holds,
+// read-only.
 using System.Drawing;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;
