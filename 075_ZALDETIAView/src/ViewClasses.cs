@@ -1,6 +1,5 @@
-// The view library's own classes that its grid adapters and the scheduler's parts name and no file of the first commit
-// declares; written from their callers (the members they use, nothing more). A view itself (IView) is handed in by the
-// screen that shows it.
+// The view library's own classes that its grid adapters and the scheduler's parts name, with the members those callers
+// use and nothing more. A view itself (IView) is handed in by the screen that shows it.
 using System;
 using System.Collections;
 using System.Collections.Generic;

@@ -1,5 +1,4 @@
-// ViewHelper: missing from the first commit; written from its caller (199's special part search, which builds its
-// SQL with it).
+// ViewHelper, used by 199's special part search, which builds its SQL with it.
 namespace ZALDETIA.View
 {
     public static class ViewHelper

@@ -1,6 +1,6 @@
 // The view library's views, sorts, tags and paging list that the scheduler's schedule (135) and shipping (104) screens
-// name and no file of the first commit declares; written from their callers (the members they use, nothing more). The
-// data access (077's BaseDataAccess) fills a view's items; the screens show them through the grid adapters.
+// name, with the members those callers use and nothing more. The data access (077's BaseDataAccess) fills a view's
+// items; the screens show them through the grid adapters.
 using System;
 using System.Collections;
 using System.Collections.Generic;
