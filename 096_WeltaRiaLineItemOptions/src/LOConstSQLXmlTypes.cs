@@ -1,8 +1,8 @@
 namespace WeltaRia.LineItemOptions
 {
     /// <summary>
-    /// The XmlType of a line item option row (declared nowhere in the first commit; written from its callers): read
-    /// from the unit configuration's elements, or from its bill of materials.
+    /// The XmlType of a line item option row: read from the unit configuration's elements, or from its bill of
+    /// materials.
     /// </summary>
     public enum LOConstSQLXmlTypes
     {
