@@ -1,5 +1,5 @@
-// Strings: missing from the first commit (PartsConfigurator reads these six); the part's resource class, looked up in
-// Strings.resx (manifest ZALDETIA.PartsConfigurator.resources.Strings) like the other parts' Strings classes.
+// Strings: the part's resource class (PartsConfigurator reads these six), looked up in Strings.resx (manifest
+// ZALDETIA.PartsConfigurator.resources.Strings) like the other parts' Strings classes.
 namespace ZALDETIA.PartsConfigurator
 {
     internal class Strings
