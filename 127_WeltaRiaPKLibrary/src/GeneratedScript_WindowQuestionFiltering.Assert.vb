@@ -11,7 +11,7 @@ Partial Public Class GeneratedScript_WindowQuestionFiltering
 
     ''' <summary>
     ''' The generated question lookups' test of a group, question or window they may not have found (the window info's
-    ''' InitQuestions): True when there is none. Declared nowhere in the first commit: written from those callers.
+    ''' InitQuestions): True when there is none.
     ''' </summary>
     Private Shared Function IsNull(ByVal value As Object) As Boolean
         Return value Is Nothing

@@ -1,6 +1,6 @@
 Partial Public Class GeneratedScript_WindowQuestionFiltering
 
-    ' The product data the generated rules name and no file of the first commit declares, written from those callers.
+    ' The product data the generated rules name.
     ' Values the rules themselves give are kept: Thermodor and Thermoplastic are the series 18 and 1 of the same rule
     ' written with numbers (R85462 beside R73170), the series ids stand in the PARTCLASSSeriesId names, and the grille
     ' types are the answers the history entries log beside them. The other series and the bifold door's id are held by
