@@ -1,5 +1,5 @@
-// IBinLogic: missing from the first commit; written from its implementer (BaseBinLogic) and its caller (135's
-// MainSchedulesControl, which creates the binning module a schedule names and runs it on a batch's items).
+// IBinLogic, implemented by BaseBinLogic and used by 135's MainSchedulesControl, which creates the binning module a
+// schedule names and runs it on a batch's items.
 using System.Collections;
 
 namespace ZALDETIA.SchedulerNET
