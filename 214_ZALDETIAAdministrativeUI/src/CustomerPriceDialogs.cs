@@ -1,6 +1,6 @@
-// FormCustomerPriceManagement, FormCustomerPriceItemEdit: missing from the first commit; written from their callers (009's
-// Form1 opens customer price management; CtrlCustomerPriceManagement adds and edits its items in FormCustomerPriceItemEdit,
-// which picks codes and clients in FormCustomerPriceItemDiscountCodes and FormCustomerPriceItemClients beside it).
+// FormCustomerPriceManagement, FormCustomerPriceItemEdit: 009's Form1 opens customer price management;
+// CtrlCustomerPriceManagement adds and edits its items in FormCustomerPriceItemEdit, which picks codes and clients in
+// FormCustomerPriceItemDiscountCodes and FormCustomerPriceItemClients beside it.
 using System;
 using System.Drawing;
 using System.Windows.Forms;

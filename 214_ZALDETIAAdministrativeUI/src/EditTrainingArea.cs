@@ -1,7 +1,7 @@
-// EditTrainingArea: missing from the first commit; written from its caller (EditTrainingModule's add and edit) and
-// from EditTrainingGroup beside it, one level up: the dialog that names a training area and lists, orders, enables
-// and disables its groups (each edited with EditTrainingGroup). Save stores the area (so a new one gets its custom
-// ID) and keeps the dialog open; Accept stores and closes.
+// EditTrainingArea, opened by EditTrainingModule's add and edit, one level above EditTrainingGroup beside it: the
+// dialog that names a training area and lists, orders, enables and disables its groups (each edited with
+// EditTrainingGroup). Save stores the area (so a new one gets its custom ID) and keeps the dialog open; Accept stores
+// and closes.
 using System;
 using System.Windows.Forms;
 using ZALDETIA.AdministrativeUI.Properties;

@@ -1,6 +1,5 @@
-// FormEditClientTaxCode: missing from the first commit; written from its caller (FormClientTaxCodeList's add and edit):
-// the dialog that edits one client tax code's name, place and rates. It works on a copy; on OK, TaxCode holds the
-// edited code, which the list saves.
+// FormEditClientTaxCode, opened by FormClientTaxCodeList's add and edit: the dialog that edits one client tax code's
+// name, place and rates. It works on a copy; on OK, TaxCode holds the edited code, which the list saves.
 using System;
 using System.Drawing;
 using System.Globalization;

@@ -1,6 +1,6 @@
-// FormEditTranslations: missing from the first commit; written from its caller (009's Form1, Tools/Translator menu):
-// edits the translations of one translation table (Translator.GetTranslationTables) for one installed language through the
-// server's LoadTranslationData/SaveTranslationData, and opens FormTranslationsImportExport for import and export.
+// FormEditTranslations, opened from 009's Form1 (Tools/Translator menu): edits the translations of one translation
+// table (Translator.GetTranslationTables) for one installed language through the server's
+// LoadTranslationData/SaveTranslationData, and opens FormTranslationsImportExport for import and export.
 using System;
 using System.Collections.Generic;
 using System.Data;

@@ -1,7 +1,6 @@
-// ManageCenterpointViews: missing from the first commit; written from its caller (the main window's Centerpoint views
-// menu item opens it with its icon and the application object), from SetupCenterpointView beside it and from the
-// delete question this part's strings keep for it: the list of saved Centerpoint views, where a view is added or
-// edited (in SetupCenterpointView) or deleted.
+// ManageCenterpointViews: the list of saved Centerpoint views, where a view is added or edited (in SetupCenterpointView
+// beside it) or deleted (with the delete question this part's strings keep for it). The main window's Centerpoint views
+// menu item opens it with its icon and the application object.
 using System;
 using System.Drawing;
 using System.Windows.Forms;

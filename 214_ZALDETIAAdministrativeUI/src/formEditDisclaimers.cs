@@ -1,7 +1,7 @@
-// formEditDisclaimers: missing from the first commit; written from its caller (the main window's disclaimer menu opens
-// it for one client, then syncs that client's disclaimers) and from the questions this part's strings keep for it
-// (delete a disclaimer, make it or stop it being the default): the client's quote disclaimers, each a title and a
-// text, added, edited, deleted and marked default here, each change stored at once.
+// formEditDisclaimers: the client's quote disclaimers, each a title and a text, added, edited, deleted and marked
+// default here, each change stored at once, with the questions this part's strings keep for it (delete a disclaimer,
+// make it or stop it being the default). The main window's disclaimer menu opens it for one client, then syncs that
+// client's disclaimers.
 using System;
 using System.Drawing;
 using System.Windows.Forms;

@@ -1,6 +1,6 @@
-// Resources: the assembly's image resources, missing from the first commit (no Resources.Designer.cs or .resx); written
-// from its callers (the training editors' remove/enable buttons, the client grouping screens). Each image is a blank
-// 16x16 placeholder until the real images are added.
+// Resources: the assembly's image resources (there is no Resources.Designer.cs or .resx), used by the training editors'
+// remove/enable buttons and the client grouping screens. Each image is a blank 16x16 placeholder until the real images
+// are added.
 using System.Drawing;
 
 namespace ZALDETIA.AdministrativeUI.Properties
