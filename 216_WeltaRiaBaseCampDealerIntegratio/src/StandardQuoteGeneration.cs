@@ -1,6 +1,6 @@
 // The dealer integration framework's standard quote generation (the interface the quote processor implements and its
-// return codes): missing from the first commit; written from its caller (QuoteProcessor; Program writes the code's
-// number to Outputs.xml, where 0 is success and 1 a failure, the value it starts from).
+// return codes), used by QuoteProcessor; Program writes the code's number to Outputs.xml, where 0 is success and 1 a
+// failure, the value it starts from.
 namespace ZALDETIA.DealerIntegration.Framework
 {
     public enum StandardQuoteGenerationReturnCode
