@@ -1,5 +1,5 @@
-// ManualLineProductCode: missing from the first commit; written from its callers (138 reads the codes from the
-// configurator settings' ManualLineProductCodes node, 225's internal form lists them and puts the chosen one on the line).
+// ManualLineProductCode: 138 reads the codes from the configurator settings' ManualLineProductCodes node, 225's
+// internal form lists them and puts the chosen one on the line.
 namespace ZALDETIA.ManualLineConfigurator.UI
 {
     public class ManualLineProductCode

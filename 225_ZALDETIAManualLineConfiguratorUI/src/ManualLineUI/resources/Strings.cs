@@ -1,5 +1,5 @@
-// Strings: the manual line forms' message texts. The class and its .resx are missing from the first commit; written from
-// the callers: one property per name they read, each text spelled out from its name.
+// Strings: the manual line forms' message texts, one property per name the forms read, each text spelled out from its
+// name.
 namespace ManualLineUI.resources
 {
     public class Strings
