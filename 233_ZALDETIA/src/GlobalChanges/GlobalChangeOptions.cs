@@ -1,5 +1,5 @@
-// GlobalChangeOptions: missing from the first commit; written from its callers (AGlobalChangesForm.GetChosenOptions,
-// GCNewWorkFlow, GlobalChangeStatusWPF): what the global changes form chose, handed to the status window that applies it.
+// GlobalChangeOptions, used by AGlobalChangesForm.GetChosenOptions, GCNewWorkFlow and GlobalChangeStatusWPF: what the
+// global changes form chose, handed to the status window that applies it.
 using System.Collections.Generic;
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.CommonLibrary.Quotation;

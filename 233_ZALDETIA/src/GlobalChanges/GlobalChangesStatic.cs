@@ -1,8 +1,8 @@
-// GlobalChangesStatic: missing from the first commit; written from its callers (GCNewWorkFlow, GlobalChangeStatusWPF):
-// applies the chosen global changes to one line item master through the configurator and hands back what the call
-// reported, which GlobalChangesHelper.DetermineGlobalChangesToSpecificLineOutput turns into the line's messages. The quote
-// window's global changes (078) and series changes (SeriesChangesStatic) start here too: which configurator's changes,
-// then the changes form and the status window that applies them, as SeriesChangesStatic.RunSeriesChanges does for series.
+// GlobalChangesStatic, used by GCNewWorkFlow and GlobalChangeStatusWPF: applies the chosen global changes to one line
+// item master through the configurator and hands back what the call reported, which
+// GlobalChangesHelper.DetermineGlobalChangesToSpecificLineOutput turns into the line's messages. The quote window's
+// global changes (078) and series changes (SeriesChangesStatic) start here too: which configurator's changes, then the
+// changes form and the status window that applies them, as SeriesChangesStatic.RunSeriesChanges does for series.
 using System;
 using System.Collections;
 using System.Collections.Generic;

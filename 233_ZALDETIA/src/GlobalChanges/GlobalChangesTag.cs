@@ -1,5 +1,5 @@
-// GlobalChangesTag: missing from the first commit; written from its callers (GlobalChangeStatusWPF, GlobalChangeStatusForLine,
-// GlobalChangesSeriesStatus): the tag of a status row, the messages a global change left on that row's line.
+// GlobalChangesTag, used by GlobalChangeStatusWPF, GlobalChangeStatusForLine and GlobalChangesSeriesStatus: the tag of
+// a status row, the messages a global change left on that row's line.
 using System;
 
 namespace ZALDETIA.GlobalChanges
