@@ -1,5 +1,5 @@
-// CenterpointMainResources.Strings: missing from the first commit (the main program's messages; its Designer class and
-// .resx are not there): the texts its names say, read from Strings.resx beside this file.
+// CenterpointMainResources.Strings: the main program's messages, the texts its names say, read from Strings.resx beside
+// this file.
 namespace CenterpointMain.CenterpointMainResources
 {
     using System.Globalization;

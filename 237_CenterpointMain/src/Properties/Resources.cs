@@ -1,5 +1,5 @@
-// WeltaRia.Properties.Resources: missing from the first commit (the main program's own resources): DefaultIcon, the
-// window icon when the configuration names none; a blank placeholder icon (DefaultIcon.ico beside this file).
+// WeltaRia.Properties.Resources, the main program's own resources: DefaultIcon, the window icon when the configuration
+// names none; a blank placeholder icon (DefaultIcon.ico beside this file).
 namespace WeltaRia.Properties
 {
     using System.Drawing;
