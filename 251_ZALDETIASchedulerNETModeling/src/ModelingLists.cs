@@ -1,5 +1,4 @@
-// The modeling lists: missing from the first commit; written from their callers (ModelDataAccess and
-// ModelCalenderControl), beside 062's modeling data classes they hold.
+// The modeling lists, used by ModelDataAccess and ModelCalenderControl, beside 062's modeling data classes they hold.
 using System.Collections;
 using System.Collections.Generic;
 
