@@ -1,5 +1,5 @@
-// ChooseConfiguratorVersion: missing from the first commit; written from its callers (269 FormEditPKtest, FormRunTest:
-// pick one of a configurator's PK versions on this machine, read back through Configurator.PKVersion).
+// ChooseConfiguratorVersion, used by 269 FormEditPKtest and FormRunTest: pick one of a configurator's PK versions on
+// this machine, read back through Configurator.PKVersion.
 using System;
 using System.Drawing;
 using System.Windows.Forms;

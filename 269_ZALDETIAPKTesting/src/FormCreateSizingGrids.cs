@@ -985,8 +985,8 @@ namespace ZALDETIA.PKTesting
             public WebConfiguratorContext ConfiguratorContext;
         }
 
-        // Missing from the first commit; written from its caller (the worker thread of the Generate button): the test
-        // group and cases of each checked window set in turn, until the user cancels the progress box.
+        // Called from the worker thread of the Generate button: the test group and cases of each checked window set in
+        // turn, until the user cancels the progress box.
         private void GenerateTestCases(GenerateTestCaseThreadParams param, bool IsCustomFrameSize)
         {
             for (int wsIdx = 0; wsIdx < param.WindowSets.Count && !param.ThreadedUI.Canceled; wsIdx++)

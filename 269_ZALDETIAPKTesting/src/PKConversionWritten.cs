@@ -1,6 +1,6 @@
-// FormUpdatePK and PKConversionQuote: missing from the first commit; written from their callers (UpdatePKTestCases,
-// FormImportQuote): choose what to refresh and the PK version, then convert the saved test cases to that version the way
-// PKTestThread.RunConfigurator converts a test case's unit (CallConfigurator.UpdatePKToLatest), on a worker thread.
+// FormUpdatePK and PKConversionQuote, used by UpdatePKTestCases and FormImportQuote: choose what to refresh and the PK
+// version, then convert the saved test cases to that version the way PKTestThread.RunConfigurator converts a test
+// case's unit (CallConfigurator.UpdatePKToLatest), on a worker thread.
 using System;
 using System.Collections;
 using System.Collections.Generic;

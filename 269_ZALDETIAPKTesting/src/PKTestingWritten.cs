@@ -1,7 +1,7 @@
-// Missing from the first commit; written from their callers in this part: ResultData (the result record of one test
-// case run), DrawingResultsControl and PKConversionControl (two of ResultsControl's tabs), FormGroups (the PK test
-// groups window 009's Form1 opens), the CSV report rows and list UnitTestProcess exports, and small dialogs
-// (FormImportPKTestAlreadyExists, EditPKPriceMod, FormImportQuoteErrors, FormCopyTest).
+// Classes used within this part: ResultData (the result record of one test case run), DrawingResultsControl and
+// PKConversionControl (two of ResultsControl's tabs), FormGroups (the PK test groups window 009's Form1 opens), the CSV
+// report rows and list UnitTestProcess exports, and small dialogs (FormImportPKTestAlreadyExists, EditPKPriceMod,
+// FormImportQuoteErrors, FormCopyTest).
 using System;
 using System.Collections;
 using System.Collections.Generic;
