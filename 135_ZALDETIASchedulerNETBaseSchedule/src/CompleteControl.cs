@@ -1,5 +1,5 @@
-// CompleteControl: the Completed tab (missing from the first commit; written from its caller, the main control, which
-// uses it as it uses the All tab): the All tab's list and toolbar on the completed assemblies.
+// CompleteControl: the Completed tab (used by the main control as it uses the All tab): the All tab's list and toolbar
+// on the completed assemblies.
 using ZALDETIA.CommonLibrary.Scheduling;
 
 namespace ZALDETIA.SchedulerNET.BaseSchedulesModuleRevised

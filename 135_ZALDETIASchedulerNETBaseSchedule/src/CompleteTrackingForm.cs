@@ -1,6 +1,5 @@
-// CompleteTrackingForm as the schedules open it (missing from the first commit under this form; written from its
-// callers, the main control's and the list's View Tracking): 026's tracking window, opened with the scheduler's
-// objects and showing a work order (1) or an assembly sequence (2).
+// CompleteTrackingForm as the schedules open it (used by the main control's and the list's View Tracking): 026's
+// tracking window, opened with the scheduler's objects and showing a work order (1) or an assembly sequence (2).
 using System.Drawing;
 using ZALDETIA.ApplicationObject;
 

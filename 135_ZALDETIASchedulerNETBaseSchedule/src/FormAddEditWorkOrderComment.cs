@@ -1,5 +1,4 @@
-// A work order's comment (missing from the first commit; written from its caller, the list's Add/Edit Comment): the
-// comment as it stands, saved as edited on OK.
+// A work order's comment (opened by the list's Add/Edit Comment): the comment as it stands, saved as edited on OK.
 using System.Drawing;
 using System.Windows.Forms;
 

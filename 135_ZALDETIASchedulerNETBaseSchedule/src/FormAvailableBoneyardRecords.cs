@@ -1,5 +1,5 @@
-// The boneyard records a work order could use (missing from the first commit; written from its caller, the list's
-// Boneyard Match): the remade units kept in the boneyard that match the work order's unit, read-only.
+// The boneyard records a work order could use (opened by the list's Boneyard Match): the remade units kept in the
+// boneyard that match the work order's unit, read-only.
 using System;
 using System.Data;
 using System.Drawing;

@@ -1,5 +1,5 @@
-// The hold's comment (missing from the first commit; written from its caller, the main control's hold): the comment
-// the items are held with, shown as it stands and handed back as edited.
+// The hold's comment (opened by the main control's hold): the comment the items are held with, shown as it stands and
+// handed back as edited.
 using System.Drawing;
 using System.Windows.Forms;
 

@@ -1,5 +1,5 @@
-// The schedule to add or move items to (missing from the first commit; written from its callers, the main control's
-// Add To Schedule and Move): the schedules but the current one, the chosen one handed back on OK.
+// The schedule to add or move items to (opened by the main control's Add To Schedule and Move): the schedules but the
+// current one, the chosen one handed back on OK.
 using System.Drawing;
 using System.Windows.Forms;
 

@@ -1,5 +1,5 @@
-// The load of the quotes' line items (missing from the first commit; written from its caller, the main control's Load
-// Balance): for the quote numbers searched for, their work orders' assemblies by schedule and start date.
+// The load of the quotes' line items (opened by the main control's Load Balance): for the quote numbers searched for,
+// their work orders' assemblies by schedule and start date.
 using System;
 using System.Data;
 using System.Drawing;

@@ -1,6 +1,5 @@
-// The favourite views of a schedule (missing from the first commit; written from its caller, the list's Manage
-// Favorite Views): the views of the schedule's node of the preference file (View elements, their ViewName), which the
-// user removes from the node; the caller saves the file.
+// The favourite views of a schedule (opened by the list's Manage Favorite Views): the views of the schedule's node of
+// the preference file (View elements, their ViewName), which the user removes from the node; the caller saves the file.
 using System.Drawing;
 using System.Windows.Forms;
 using System.Xml;

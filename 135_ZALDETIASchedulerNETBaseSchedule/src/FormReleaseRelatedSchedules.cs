@@ -1,6 +1,6 @@
-// The release to WIP of related schedules (missing from the first commit; written from its caller, the main control's
-// release of a production schedule with child schedules): one batch's start, shift and notes, and a tab a schedule with
-// its assemblies among those selected and its paperwork, machines, labels and cut lists (a ReleaseToWIPControl each).
+// The release to WIP of related schedules (opened by the main control's release of a production schedule with child
+// schedules): one batch's start, shift and notes, and a tab a schedule with its assemblies among those selected and its
+// paperwork, machines, labels and cut lists (a ReleaseToWIPControl each).
 using System;
 using System.Collections;
 using System.Drawing;

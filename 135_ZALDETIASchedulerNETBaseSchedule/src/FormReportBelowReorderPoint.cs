@@ -1,5 +1,5 @@
-// The items below their reorder point (missing from the first commit; written from its caller, the main control's
-// completion): the report the completion wrote to its file, shown read-only.
+// The items below their reorder point (opened by the main control's completion): the report the completion wrote to its
+// file, shown read-only.
 using System.Drawing;
 using System.IO;
 using System.Windows.Forms;

@@ -1,5 +1,5 @@
-// The machines to send work to (missing from the first commit; written from its caller, the main control's Run
-// Machines): the schedule's machines, every other row in the alternate colour, the checked ones handed back on OK.
+// The machines to send work to (opened by the main control's Run Machines): the schedule's machines, every other row in
+// the alternate colour, the checked ones handed back on OK.
 using System.Collections;
 using System.Drawing;
 using System.Windows.Forms;

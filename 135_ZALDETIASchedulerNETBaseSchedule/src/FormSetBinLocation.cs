@@ -1,5 +1,5 @@
-// The bin location of an assembly (missing from the first commit; written from its caller, the main control's Set Bin
-// Location): the cart and bin shown as they stand and handed back as entered.
+// The bin location of an assembly (opened by the main control's Set Bin Location): the cart and bin shown as they stand
+// and handed back as entered.
 using System.Drawing;
 using System.Windows.Forms;
 

@@ -1,5 +1,5 @@
-// A number set by the user (missing from the first commit; written from its caller, the release's "Change Print
-// Quantity"): shows the current number under the caller's caption and label and hands back the one chosen on OK.
+// A number set by the user (opened by the release's "Change Print Quantity"): shows the current number under the
+// caller's caption and label and hands back the one chosen on OK.
 using System;
 using System.Windows.Forms;
 

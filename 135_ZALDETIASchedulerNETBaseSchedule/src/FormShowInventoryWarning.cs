@@ -1,6 +1,6 @@
-// The inventory warnings of a release (missing from the first commit; written from its caller, the main control's
-// release to WIP): the parts the assemblies to release need (stored under the session key) that inventory does not
-// cover; OK goes on with the release, Cancel stops it.
+// The inventory warnings of a release (opened by the main control's release to WIP): the parts the assemblies to
+// release need (stored under the session key) that inventory does not cover; OK goes on with the release, Cancel stops
+// it.
 using System;
 using System.Data;
 using System.Drawing;

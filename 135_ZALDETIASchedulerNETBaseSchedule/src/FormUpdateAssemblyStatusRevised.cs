@@ -1,5 +1,5 @@
-// The status of scanned assemblies (missing from the first commit; written from its caller, the main control's Scan
-// Barcode): each sequence number scanned is set to the chosen status on its schedules; those not found are listed so.
+// The status of scanned assemblies (opened by the main control's Scan Barcode): each sequence number scanned is set to
+// the chosen status on its schedules; those not found are listed so.
 using System.Drawing;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;

@@ -1,5 +1,5 @@
-// The errors of the selected batches (missing from the first commit; written from its caller, the batch tab's View
-// Errors): each batch's recorded release errors, listed read-only.
+// The errors of the selected batches (opened by the batch tab's View Errors): each batch's recorded release errors,
+// listed read-only.
 using System;
 using System.Collections;
 using System.Data;

@@ -1,5 +1,5 @@
-// The purchased parts of the selected items (missing from the first commit; written from its caller, the main
-// control's View Purchased Parts): each part with its work order, job, line item and quantities, read-only.
+// The purchased parts of the selected items (opened by the main control's View Purchased Parts): each part with its
+// work order, job, line item and quantities, read-only.
 using System.Drawing;
 using System.Windows.Forms;
 

@@ -1,6 +1,6 @@
-// PaperworkRelease, MachineRelease, LabelRelease, CutListRelease: missing from the first commit; written from their
-// caller (ReleaseToWIPControl, whose tabs they are). Each lists what a release to WIP can put out (reports, or the
-// schedule's machines) with a check box a row, the row's Tag the report or machine, and answers the checked ones.
+// PaperworkRelease, MachineRelease, LabelRelease, CutListRelease: the tabs of ReleaseToWIPControl. Each lists what a
+// release to WIP can put out (reports, or the schedule's machines) with a check box a row, the row's Tag the report or
+// machine, and answers the checked ones.
 using System;
 using System.Collections;
 using System.Windows.Forms;

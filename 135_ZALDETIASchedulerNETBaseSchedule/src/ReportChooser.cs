@@ -1,5 +1,5 @@
-// ReportChooser as the schedules open it (missing from the first commit under this form; written from its caller, the
-// main control's Display Reports): 199's report chooser, whose View is also raised with the report as an object.
+// ReportChooser as the schedules open it (used by the main control's Display Reports): 199's report chooser, whose View
+// is also raised with the report as an object.
 using System.Collections;
 using ZALDETIA.CommonLibrary;
 

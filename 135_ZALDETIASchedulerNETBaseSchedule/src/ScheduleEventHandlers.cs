@@ -1,6 +1,5 @@
-// The schedule tabs' events: missing from the first commit; written from their callers (BaseToolBarControl
-// raises the first three with no arguments; the list control raises the others with its selected items, and the
-// tab controls, BatchControl among them, hand them on to the host).
+// The schedule tabs' events (BaseToolBarControl raises the first three with no arguments; the list control raises the
+// others with its selected items, and the tab controls, BatchControl among them, hand them on to the host).
 using System;
 using System.Collections;
 using System.Windows.Forms;
