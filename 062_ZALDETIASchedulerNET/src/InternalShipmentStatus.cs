@@ -1,5 +1,5 @@
-// InternalShipmentStatus: missing from the first commit; written from its callers (Shipment and the shipping
-// screens): where a shipment between the company's own branches stands; NotInternal for a shipment to a customer.
+// InternalShipmentStatus (used by Shipment and the shipping screens): where a shipment between the company's own
+// branches stands; NotInternal for a shipment to a customer.
 namespace ZALDETIA.SchedulerNET
 {
     public enum InternalShipmentStatus

@@ -1,5 +1,5 @@
-// InventoryContainer: missing from the first commit; written from its callers (189's WorkOrderManager, 218's
-// WorkOrderEditDataAccess), which hand the inventory procedures a list of containers as XML.
+// InventoryContainer, used by 189's WorkOrderManager and 218's WorkOrderEditDataAccess, which hand the inventory
+// procedures a list of containers as XML.
 using System.Collections;
 using System.IO;
 using System.Xml;

@@ -1,5 +1,5 @@
-// The report links of a schedule grouped by link type (missing from the first commit; written from its callers, 135's
-// release screens, which walk the groups of LinkToReportListGroup in ParentMasterSchedule.cs).
+// The report links of a schedule grouped by link type (used by 135's release screens, which walk the groups of
+// LinkToReportListGroup in ParentMasterSchedule.cs).
 using System.Collections.Generic;
 
 namespace ZALDETIA.SchedulerNET

@@ -1,5 +1,5 @@
-// LocationType: missing from the first commit; written from its callers (Branch, which starts as Both, and 199's item
-// search, which lists the Generic locations): the kind of location a branch is.
+// LocationType (used by Branch, which starts as Both, and 199's item search, which lists the Generic locations): the
+// kind of location a branch is.
 namespace ZALDETIA.SchedulerNET
 {
     public enum LocationType

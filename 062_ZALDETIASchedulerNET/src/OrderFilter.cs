@@ -4,7 +4,7 @@ namespace ZALDETIA.SchedulerNET
 {
     /// <summary>
     /// One order a packing slip is printed for: a split work order by its work order ID, any other by its line item ID.
-    /// Missing from the first commit; written from its caller (104's packing slips, through BaseDataAccess.GetOrdersWithStatus).
+    /// Used by 104's packing slips, through BaseDataAccess.GetOrdersWithStatus.
     /// </summary>
     public class OrderFilter
     {

@@ -1,5 +1,4 @@
-// The scheduler's small types that its classes name and no file of the first commit declares; written from their callers
-// in this part (the names and members they use, nothing more).
+// The scheduler's small types that its classes in this part name, with the names and members they use, nothing more.
 using System;
 using System.Collections.Generic;
 

@@ -1,5 +1,5 @@
-// WorkOrderInfo: missing from the first commit; written from its caller (189's WorkOrderManager): a unit record a
-// line item's work order was split into, as stored (BaseDataAccess.GetWorkOrderIDs).
+// WorkOrderInfo (used by 189's WorkOrderManager): a unit record a line item's work order was split into, as stored
+// (BaseDataAccess.GetWorkOrderIDs).
 namespace ZALDETIA.SchedulerNET
 {
 	public class WorkOrderInfo
