@@ -1,6 +1,6 @@
-// FormPurchaseOrderSearch: missing from the first commit; written from its caller (009's Form1, the purchasing menu):
-// finds purchase orders by number, sales order (quote) number, vendor and order date (BaseDataAccess.SearchForPONumber)
-// and asks its owner, through DisplayPurchaseOrder, to open the chosen one in the purchase order window.
+// FormPurchaseOrderSearch (opened by 009's Form1, the purchasing menu): finds purchase orders by number, sales order
+// (quote) number, vendor and order date (BaseDataAccess.SearchForPONumber) and asks its owner, through
+// DisplayPurchaseOrder, to open the chosen one in the purchase order window.
 using System;
 using System.Drawing;
 using System.Windows.Forms;

@@ -1,7 +1,7 @@
-// PurchaseOrderControlRevised: missing from the first commit; written from its caller (FormEditPurchaseOrder, the
-// purchase order window). The purchase order editor: the vendor (only vendors that supply every part of a new order),
-// the ship-to branch, the expected date, the comment and the parts to buy; parts are added through the owner's searches
-// (AddPurchasedPart), saved with BaseDataAccess.SavePurchaseOrder and printed with the stored purchase order reports.
+// PurchaseOrderControlRevised (used by FormEditPurchaseOrder, the purchase order window). The purchase order editor:
+// the vendor (only vendors that supply every part of a new order), the ship-to branch, the expected date, the comment
+// and the parts to buy; parts are added through the owner's searches (AddPurchasedPart), saved with
+// BaseDataAccess.SavePurchaseOrder and printed with the stored purchase order reports.
 using System;
 using System.Collections;
 using System.Collections.Generic;

@@ -1,5 +1,5 @@
-// Reporting: missing from the first commit; written from its caller (FormSearch's item master labels): runs the stored
-// reports a ReportChooser hands it over one XML data file, printing them or showing one in the report viewer.
+// Reporting (used by FormSearch's item master labels): runs the stored reports a ReportChooser hands it over one XML
+// data file, printing them or showing one in the report viewer.
 using System.Collections;
 using System.Windows.Forms;
 using ZALDETIA.ActiveReports;

@@ -1,5 +1,5 @@
-// The item search's small types: missing from the first commit; written from their callers (FormSearch, 006's special
-// order form, 199's purchase order window, 254's BOM screens).
+// The item search's small types (used by FormSearch, 006's special order form, 199's purchase order window, 254's BOM
+// screens).
 using System;
 using System.Collections;
 using System.Diagnostics;

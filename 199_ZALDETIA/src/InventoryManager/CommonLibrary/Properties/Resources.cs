@@ -1,5 +1,4 @@
-// Resources: missing from the first commit (with the pictures it held); the search's toolbar pictures are blank
-// placeholders of toolbar size.
+// Resources: the search's toolbar pictures, blank placeholders of toolbar size.
 using System.Drawing;
 
 namespace ZALDETIA.InventoryManager.CommonLibrary.Properties

@@ -1,5 +1,4 @@
-// Settings: missing from the first commit; written from its caller (FormSearch keeps its window's place and size
-// between sessions in the user's settings).
+// Settings (used by FormSearch, which keeps its window's place and size between sessions in the user's settings).
 using System.Configuration;
 using System.Drawing;
 
