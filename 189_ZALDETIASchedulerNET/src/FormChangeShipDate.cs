@@ -1,5 +1,5 @@
-// FormChangeShipDate: missing from the first commit; written from its caller (WorkOrderManager's ship, completion,
-// load and start date changes): asks for a date, and with communication notes on, the notes sent with the change.
+// FormChangeShipDate (used by WorkOrderManager's ship, completion, load and start date changes): asks for a date, and
+// with communication notes on, the notes sent with the change.
 using System;
 using System.Windows.Forms;
 

@@ -1,5 +1,5 @@
-// FormChangeShipMethod: missing from the first commit; written from its caller (WorkOrderManager.ChangeShipMethod):
-// asks for a ship method, out of those the data access holds.
+// FormChangeShipMethod (used by WorkOrderManager.ChangeShipMethod): asks for a ship method, out of those the data
+// access holds.
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary.Scheduling;
 

@@ -1,5 +1,5 @@
-// FormChangeStatus: missing from the first commit; written from its caller (WorkOrderManager.ChangeStatus): asks for
-// a work order's new scheduled status, starting at the one given.
+// FormChangeStatus (used by WorkOrderManager.ChangeStatus): asks for a work order's new scheduled status, starting at
+// the one given.
 using System;
 using System.Collections;
 using System.Windows.Forms;

@@ -1,5 +1,5 @@
-// FormSplitWorkOrders: missing from the first commit; written from its caller (WorkOrderManager's split of a work
-// order that is not split per unit): lists the order's units and the user checks those that go to a new work order.
+// FormSplitWorkOrders (used by WorkOrderManager's split of a work order that is not split per unit): lists the order's
+// units and the user checks those that go to a new work order.
 using System.Collections;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary.Scheduling;

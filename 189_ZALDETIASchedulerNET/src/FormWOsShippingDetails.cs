@@ -1,6 +1,6 @@
-// FormWOsShippingDetails and ShippingWOsViewTypes: missing from the first commit; written from their caller
-// (WorkOrderManager's location and shipping checks when orders are scanned complete): a row a work order, where the
-// user enters its location, its tracking number, or both, as the view asks; what is required must be given.
+// FormWOsShippingDetails and ShippingWOsViewTypes (used by WorkOrderManager's location and shipping checks when orders
+// are scanned complete): a row a work order, where the user enters its location, its tracking number, or both, as the
+// view asks; what is required must be given.
 using System;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary.Scheduling;
