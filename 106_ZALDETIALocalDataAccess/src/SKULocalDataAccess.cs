@@ -1,6 +1,6 @@
-// SKULocalDataAccess: missing from the first commit; written from its callers (clsDataAccess makes one and hands it
-// out as its StockUnitDataAccess; 168, 099 and 059 make their own on the application folder) and from the SQL data
-// access of stock units (196), on the stock unit tables of the local Centerpoint database of the folder.
+// SKULocalDataAccess: the local counterpart of the SQL data access of stock units (196), on the stock unit tables of
+// the local Centerpoint database of the folder. clsDataAccess makes one and hands it out as its StockUnitDataAccess;
+// 168, 099 and 059 make their own on the application folder.
 using System;
 using System.Collections.Generic;
 using System.Data;

@@ -1,6 +1,5 @@
 // Creates the local database file from the schema shipped with the local data access (LocalDatabaseSchema.sql, an
-// embedded resource), where Initialize expects the file and finds none (missing from the first commit: the file came
-// from the server).
+// embedded resource), where Initialize expects the file and finds none.
 using System.Data.Common;
 using System.IO;
 using ZALDETIA.CommonLibrary;

@@ -1,6 +1,6 @@
-// The IDataAccess members that no piece of the local clsDataAccess held (missing from the first commit), written on
-// the local database from the SQL data access's versions; the quote save (UpdateUserRecentQuotesTable), the quote tree
-// (GetQuoteChildren), the client security and the configurator lookups of the other pieces call them.
+// The IDataAccess members of the local clsDataAccess that its other pieces do not hold, the SQL data access's versions
+// on the local database; the quote save (UpdateUserRecentQuotesTable), the quote tree (GetQuoteChildren), the client
+// security and the configurator lookups of the other pieces call them.
 using System;
 using System.Data;
 using System.Data.Common;

@@ -1,5 +1,5 @@
-// Strings: the local data access's resource class (missing from the first commit; written from its caller, the
-// shared-database contact import of clsDataAccess.ClientsAndContactSync.cs), in the form of a generated strongly typed resource class.
+// Strings: the local data access's resource class (used by the shared-database contact import of
+// clsDataAccess.ClientsAndContactSync.cs), in the form of a generated strongly typed resource class.
 namespace ZALDETIA.LocalDataAccess.LocalDataAccessResources
 {
     internal class Strings
