@@ -1,6 +1,6 @@
-// PreferenceGroupList: missing from the first commit; written from its callers (005's PreferenceGroupHelper and
-// clsApplicationObject, 016, 092, 132, 176): the preference groups of a configurator's preferences XML
-// (<Groups><Group name=".." backend=".." brandid=".." security=".."><Headers>..</Headers></Group></Groups>).
+// PreferenceGroupList (used by 005's PreferenceGroupHelper and clsApplicationObject, 016, 092, 132, 176): the
+// preference groups of a configurator's preferences XML (<Groups><Group name=".." backend=".." brandid=".."
+// security=".."><Headers>..</Headers></Group></Groups>).
 using System;
 using System.Collections.Generic;
 using System.Xml;

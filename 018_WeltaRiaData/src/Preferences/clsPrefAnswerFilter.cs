@@ -1,5 +1,5 @@
-// clsPrefAnswerFilter: missing from the first commit; written from its callers (233 PreferencesDisplay, GlobalChanges):
-// the questions (by name) whose answers a preference answer filters.
+// clsPrefAnswerFilter (used by 233 PreferencesDisplay, GlobalChanges): the questions (by name) whose answers a
+// preference answer filters.
 using System.Collections.Generic;
 
 namespace ZALDETIA.CommonLibrary

@@ -1,6 +1,6 @@
-// clsPrefHeaderList: missing from the first commit; written from its callers (005's PreferenceGroupHelper, 016, 233): the
-// headers of a preference group, read from the preferences XML
-// (<Headers><Header name=".."><Question name=".." type=".." clientid=".."><Answer name=".." value=".." visible=".."/>).
+// clsPrefHeaderList (used by 005's PreferenceGroupHelper, 016, 233): the headers of a preference group, read from the
+// preferences XML (<Headers><Header name=".."><Question name=".." type=".." clientid=".."><Answer name=".." value=".."
+// visible=".."/>).
 using System;
 using System.Collections.Generic;
 using System.Xml;
