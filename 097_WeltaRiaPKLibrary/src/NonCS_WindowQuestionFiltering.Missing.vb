@@ -2,8 +2,7 @@ Imports System.Runtime.CompilerServices
 
 ''' <summary>
 ''' The trace call the stile and rail filtering makes on a FenmeroTrace switch (a changed value of a parametric, as
-''' "StartX changed: 1 -> 2"): it writes through FenmeroTrace when the switch traces information. Declared nowhere in the
-''' first commit: written from its callers (GFWOther).
+''' "StartX changed: 1 -> 2"): it writes through FenmeroTrace when the switch traces information. Used by GFWOther.
 ''' </summary>
 Friend Module TraceSwitchExtensions
     <Extension()>
@@ -15,7 +14,7 @@ End Module
 
 ''' <summary>
 ''' The PK library ids the base filtering calls through the library by name, as 150's Library names them (205: the
-''' windowset's initial setup, WindowsetInitialSetup). Declared nowhere in the first commit: written from its caller.
+''' windowset's initial setup, WindowsetInitialSetup).
 ''' </summary>
 Public Class Enumerations
     Public Enum ClassLibraries
@@ -25,7 +24,6 @@ End Class
 
 ''' <summary>
 ''' Which of an answer's names a lookup is given: the one the user sees (the stile and rail rail-shape filtering's only kind).
-''' Declared nowhere in the first commit: written from its callers.
 ''' </summary>
 Public Enum AnswerType
     AnswerVisible = 0
@@ -34,7 +32,7 @@ End Enum
 ''' <summary>
 ''' The stile and rail parametrics' shape of an answer of their questions (the Gallery's Panel Shapes): the ADP shape named as
 ''' the answer is, as NonCS_WindowQuestionFiltering.GetADPShapeFromAnswer names an answer's shape; None when no shape has
-''' that name. Declared nowhere in the first commit: written from its callers (FilterHeadRailShapes).
+''' that name. Used by FilterHeadRailShapes.
 ''' </summary>
 Public NotInheritable Class SnRParametricLibrary
     Private Sub New()

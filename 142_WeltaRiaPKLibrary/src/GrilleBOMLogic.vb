@@ -1,6 +1,5 @@
 ' The grille BOM logic's types and helpers that NonCS_DrawingLogic's grille dimensions (.27, .32, .33) name as
-' GrilleBOMLogic.X and no part of the first commit declares in that form; written from those callers. The settings
-' carry the bar BOM list of BillOfMaterials (182), whose grille hooks fill it.
+' GrilleBOMLogic.X. The settings carry the bar BOM list of BillOfMaterials (182), whose grille hooks fill it.
 Public Class GrilleBOMLogic
     Public Enum HorizontalDimLocations
         Top

@@ -1,5 +1,4 @@
-' The true divided lite details of a stile-and-rail unit's dimension detail (.26's AddTdlDetails): the helpers it calls
-' and no part of the first commit declares, written from that caller and the detail lines beside it.
+' The true divided lite details of a stile-and-rail unit's dimension detail (.26's AddTdlDetails): the helpers it calls.
 Partial Public Class NonCS_DrawingLogic
     ''' <summary>The lites (sub-units) of a true divided lite unit by row, keyed by the row's bottom, each row left to right;
     ''' Nothing when the unit has no lites.</summary>

@@ -1,5 +1,4 @@
-' The draw numbers, layer orders, attribute groups and line styles that NonCS_DrawingLogic's pieces name and no part
-' of the first commit declares, written from those callers.
+' The draw numbers, layer orders, attribute groups and line styles that NonCS_DrawingLogic's pieces name.
 Partial Public Class NonCS_DrawingLogic
     ''' <summary>The draw numbers of the cross-section drawings (GetCrossSectionedElevationDrawingSection and
     ''' GetCrossSectionDrawingSection build their sections with them).</summary>

@@ -1,6 +1,6 @@
 Partial Public Class BrickmouldDimensionCalculator
 
-    ' The product data the brickmould calculator names and no file of the first commit declares, written from those callers.
+    ' The product data the brickmould calculator names.
     ' The price book setting is the client's extra field 24, where 035's ClientPriceBookSetting and this class's pricing
     ' rules (PRICING_RULES_LOCATION_INDEX) read it. The grille appearances, the series and the client's region field are
     ' held by the product database, not by the checkout: they take values below zero, which no grille app, series or

@@ -1,5 +1,5 @@
-' The sliding glass door's proportion parameters that GetProportionParameters (WindowDrawing.vb) calls and no part of
-' the first commit declares; written from that caller and the two-panel proportions of NonCS_DrawingLogic.19.
+' The sliding glass door's proportion parameters that GetProportionParameters (WindowDrawing.vb) calls, matching the
+' two-panel proportions of NonCS_DrawingLogic.19.
 Partial Public Class WindowDrawing
     ''' <summary>
     ''' A sliding glass door's two panels meet at the middle of the frame: the proportion is half the frame width, and

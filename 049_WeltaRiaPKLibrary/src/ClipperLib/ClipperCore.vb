@@ -1,6 +1,6 @@
-' The clipping engine behind ClipperLib.vb's types, missing from the first commit: written from its callers
-' (253's ParadigmClipper and ParadigmClipperOffset, PolyTree here), handing the clipping and offsetting on to
-' the Clipper 6.4.2 package (ParagonClipper, namespace Global.ClipperLib) and its results back as these types.
+' The clipping engine behind ClipperLib.vb's types (used by 253's ParadigmClipper and ParadigmClipperOffset, PolyTree
+' here), handing the clipping and offsetting on to the Clipper 6.4.2 package (ParagonClipper, namespace
+' Global.ClipperLib) and its results back as these types.
 Imports Pkg = ClipperLib
 
 Namespace ClipperLib

@@ -1,7 +1,7 @@
 Namespace PkGeometry
     Public Interface IToIntPoints
         Function PolyPath() As IEnumerable(Of ClipperLib.IntPoint)
-        ' Members its implementers implement (missing from the first commit's declaration).
+        ' Members its implementers implement.
         ReadOnly Property StartPoint() As ClipperLib.IntPoint
         ReadOnly Property EndPoint() As ClipperLib.IntPoint
     End Interface
