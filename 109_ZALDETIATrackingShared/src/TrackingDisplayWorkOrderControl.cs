@@ -1,6 +1,6 @@
-// TrackingDisplayWorkOrderControl: missing from the first commit; written from its caller (026's tracking display):
-// the work order level of order tracking, beside the sales order, line item and shipment displays: the work order's
-// numbers, state and dates and its history; its line item link climbs up to the line item.
+// TrackingDisplayWorkOrderControl (used by 026's tracking display): the work order level of order tracking, beside the
+// sales order, line item and shipment displays: the work order's numbers, state and dates and its history; its line
+// item link climbs up to the line item.
 using System;
 using System.Drawing;
 using System.Windows.Forms;

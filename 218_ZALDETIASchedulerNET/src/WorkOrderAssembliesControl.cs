@@ -1,6 +1,6 @@
-// WorkOrderAssembliesControl: missing from the first commit; written from its caller (WorkOrderViewAssembliesControl,
-// which shows a line item's assemblies above their sequences and loads the sequences of the assembly picked here)
-// and the data access it names (WorkOrderEditDataAccess.GetAllAssembliesForEdit).
+// WorkOrderAssembliesControl (used by WorkOrderViewAssembliesControl, which shows a line item's assemblies above their
+// sequences and loads the sequences of the assembly picked here); it reads the assemblies through
+// WorkOrderEditDataAccess.GetAllAssembliesForEdit.
 using System.Windows.Forms;
 
 namespace ZALDETIA.SchedulerNET

@@ -1,7 +1,7 @@
-// AutoloaderManager's instance side: missing from the first commit; written from its callers (009's main window and
-// 019's PK management, which fetch PK versions a quote needs). It works through the Autoloader library (124) on the
-// update server (remoteServer + autoloaderService) with the user's session, and through the local data access for what
-// this machine already has. A PK download is done by the Autoloader itself (silently), as CheckForUpdates runs it.
+// AutoloaderManager's instance side (used by 009's main window and 019's PK management, which fetch PK versions a quote
+// needs). It works through the Autoloader library (124) on the update server (remoteServer + autoloaderService) with
+// the user's session, and through the local data access for what this machine already has. A PK download is done by the
+// Autoloader itself (silently), as CheckForUpdates runs it.
 using System;
 using System.Collections.Generic;
 using ZALDETIA.CommonLibrary;

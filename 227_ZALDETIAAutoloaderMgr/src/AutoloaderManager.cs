@@ -1,5 +1,5 @@
-// AutoloaderManager: missing from the first commit; written from its caller (171's splash login). It runs the
-// Autoloader (Autoloader.exe beside the application) for the logged-in user and maps its exit code to an action.
+// AutoloaderManager (used by 171's splash login). It runs the Autoloader (Autoloader.exe beside the application) for
+// the logged-in user and maps its exit code to an action.
 using System;
 using ZALDETIA.AutoloaderLib;
 

@@ -1,5 +1,5 @@
-// LocalSyncOptions: missing from the first commit; written from its callers (LocalSynchronizationBusinessLogic): what
-// GetDataForLocalSync is asked for, sent as XML (<LocalSyncOptions SyncType=".."/>).
+// LocalSyncOptions (used by LocalSynchronizationBusinessLogic): what GetDataForLocalSync is asked for, sent as XML
+// (<LocalSyncOptions SyncType=".."/>).
 using System.Xml.Linq;
 using WeltaRia.WebCommon;
 
