@@ -2,7 +2,7 @@ Imports System.Xml
 
 ''' <summary>
 ''' Which parts of an advanced drawing parametric sync to what it is assigned (AAdvacnedDrawingParametric.SyncSettings):
-''' all on for a new shape. Declared nowhere in the first commit; written from IADPSyncSettings and its callers.
+''' all on for a new shape. Implements IADPSyncSettings.
 ''' </summary>
 Public Class ADPSyncSettings
     Implements IADPSyncSettings

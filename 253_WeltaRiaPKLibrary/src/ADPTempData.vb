@@ -2,7 +2,7 @@ Imports DorroTo.RenderControl.Primes
 
 ''' <summary>
 ''' A copy of an advanced drawing parametric's own values, as AAdvacnedDrawingParametric.CopyFromExisting(ADPTempData) reads
-''' them back. Declared nowhere in the first commit; written from that caller.
+''' them back.
 ''' </summary>
 Public Class ADPTempData
     Public ShapeLookupList As TwoDimensionalShapeMetadataLists

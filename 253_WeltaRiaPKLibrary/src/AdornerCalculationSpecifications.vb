@@ -1,7 +1,6 @@
 ''' <summary>
 ''' How a GrooveAdorner cuts grooves into a panel: the grooves' count (or the spacing that gives it), their minimum distance,
-''' thickness and orientation, and the offsets of the division they share. Declared nowhere in the first commit; written
-''' from GrooveAdorner, which reads and sets it.
+''' thickness and orientation, and the offsets of the division they share. GrooveAdorner reads and sets it.
 ''' </summary>
 Public Class GrooveAdornerCalculationSpecifications
     Inherits ACalculationSpecification
@@ -71,7 +70,7 @@ End Class
 
 ''' <summary>
 ''' How a ClavosAdorner places its clavos on a wood panel: their type, size and positions (and the positions it settled on),
-''' the clearances they need, over the panel's own offsets. Declared nowhere in the first commit; written from ClavosAdorner.
+''' the clearances they need, over the panel's own offsets. Used by ClavosAdorner.
 ''' </summary>
 Public Class ClavosAdornerCalculationSpecifications
     Inherits StileAndRailWoodPanelCalculationSpecifications

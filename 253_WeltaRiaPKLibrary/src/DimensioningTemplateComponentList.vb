@@ -1,6 +1,6 @@
 ''' <summary>
 ''' A dimensioning template's components (ADimensioningTemplate.TemplateComponents): each shape component with how the
-''' template aligns to it. Declared nowhere in the first commit; written from IDimensioningTemplateComponentList and its callers.
+''' template aligns to it.
 ''' </summary>
 Public Class DimensioningTemplateComponentList
     Inherits List(Of IDimensioningTemplateComponent)

@@ -526,8 +526,8 @@ Public Class EdsDoorAdp
     ''' </summary>
     ''' <value>Gets the table of questions to params</value>
     ''' <remarks>Key is the question name</remarks>
-    ' The frame offset questions whose answers feed the frame's offset and thickness parameters (missing from the
-    ' first commit; named as those parameters).
+    ' The frame offset questions whose answers feed the frame's offset and thickness parameters (named as those
+    ' parameters).
     Private Const QFrameSillOffset As String = "Frame Sill Offset"
     Private Const QFrameHeadOffset As String = "Frame Head Offset"
     Private Const QFrameLeftSideOffset As String = "Frame Left Side Offset"

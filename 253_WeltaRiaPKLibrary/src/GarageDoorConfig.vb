@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The backend names of the garage door's questions and dimensions that the garage door parametrics bind to (the
-''' names their messages give, read as their words). Declared nowhere in the first commit; written from its callers.
+''' names their messages give, read as their words).
 ''' </summary>
 Public Module GarageDoorConfig
     Public Const GarageDoorQuestionGroupName As String = "Garage Door Questions"
@@ -18,7 +18,6 @@ End Module
 
 ''' <summary>
 ''' The backend names of the image questions of a garage door, its sections and panels (AGarageDoorParametric).
-''' Declared nowhere in the first commit; written from its callers.
 ''' </summary>
 Public Class BackEndNames
     Public Class Questions

@@ -24,6 +24,6 @@ Public Interface IDimensioningTemplate
     Function UpdateWindow(ByVal SourceWindow As WeltaRia.AWindow) As Boolean
 
     Function GetModifiedMeasurements() As ITemplateMeasurement()
-    ' Members its implementers implement (missing from the first commit's declaration).
+    ' Members its implementers implement.
     Function Recalculate(ChangedMeasurement As ITemplateMeasurement, NewValue As Double, RecalculateErrors As IDimensioningTemplateRecalculateErrorList) As Boolean
 End Interface

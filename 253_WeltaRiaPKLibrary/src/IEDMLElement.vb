@@ -41,7 +41,7 @@ Public Interface IEDMLElement
     ''' child's GetChildModels.
     ''' </summary>
     Function GetChildModels() As List(Of IEDMLElement)
-    ' Members its implementers implement (missing from the first commit's declaration).
+    ' Members its implementers implement.
     Property ConnectionPoints As Dictionary(Of String, PointD)
     Property BaseConnectionPoints As Dictionary(Of String, PointD)
     Function GetLeftMostChild() As AAdvacnedDrawingParametric

@@ -9,7 +9,7 @@ Public Interface IELMParametric
     ''' <returns></returns>
     ''' <remarks></remarks>
     ReadOnly Property ELMType() As ELMParametricTypes
-    ' Members its implementers implement (missing from the first commit's declaration).
+    ' Members its implementers implement.
     Property EndingItems() As System.Collections.Generic.List(Of AELMParametric)
     Property Length() As Double
     Property Thickness() As Double

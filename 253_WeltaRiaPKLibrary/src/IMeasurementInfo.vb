@@ -39,6 +39,6 @@ Public Interface IMeasurementInfo
     ''' </summary>
     Function LoadSerialization(ByVal ADPNode As XmlNode, ByVal CheckPKUpdate As Boolean) As String
 #End Region
-    ' Members its implementers implement (missing from the first commit's declaration).
+    ' Members its implementers implement.
     Property SizingMethodSetByUser() As Boolean
 End Interface

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The list of a dimensioning template's measurements (ATemplateMeasurementList, ITemplateMeasurement.LinkedMeasurements):
-''' ITemplateMeasurementListBase over ITemplateMeasurement. Declared nowhere in the first commit; written from its callers.
+''' ITemplateMeasurementListBase over ITemplateMeasurement.
 ''' </summary>
 Public Interface ITemplateMeasurementList
     Inherits ITemplateMeasurementListBase(Of ITemplateMeasurement)
@@ -8,23 +8,21 @@ End Interface
 
 ''' <summary>
 ''' The list of a dimensioning template's constraints (ATemplateConstraintList): ITemplateConstraintListBase over
-''' ITemplateConstraint. Declared nowhere in the first commit; written from its callers.
+''' ITemplateConstraint.
 ''' </summary>
 Public Interface ITemplateConstraintList
     Inherits ITemplateConstraintListBase(Of ITemplateConstraint)
 End Interface
 
 ''' <summary>
-''' The shape definitions by shape (AShapeDefinitionDictionary, IShapeDefinitionFactory). Declared nowhere in the first
-''' commit; written from its callers.
+''' The shape definitions by shape (AShapeDefinitionDictionary, IShapeDefinitionFactory).
 ''' </summary>
 Public Interface IShapeDefinitionDictionary
     Inherits IDictionary(Of ExtendedShapes, IShapeDefinition)
 End Interface
 
 ''' <summary>
-''' What collects a shape's limitation messages (AAdvacnedDrawingParametric). Declared nowhere in the first commit;
-''' written from its implementer.
+''' What collects a shape's limitation messages (AAdvacnedDrawingParametric).
 ''' </summary>
 Public Interface IMessageLogger
     Function GetAllLimitations() As LimitationList

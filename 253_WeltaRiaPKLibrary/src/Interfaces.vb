@@ -79,7 +79,7 @@ Public Interface IADPDrawingDetail
     ''' Takes the ADP's XmlNode and returns a String, like the sync settings loader.
     ''' </summary>
     Function LoadSerialization(ByVal ADPNode As XmlNode, ByVal CheckPKUpdate As Boolean) As String
-    ' Members its implementers implement (missing from the first commit's declaration).
+    ' Members its implementers implement.
     Function LoadCustomSerialization(SourceNode As XmlNode, FoundStandardValue As String, CheckPKUpdate As Boolean) As String
 
 
@@ -260,7 +260,7 @@ Public Interface IAdvancedDrawingParametric
     ''' <returns></returns>
     ''' <remarks></remarks>
     Function DrawMeLayers(ByRef oALLayers As ArrayList) As ArrayList
-    ' Members its implementers implement (missing from the first commit's declaration).
+    ' Members its implementers implement.
     Property HeadRadius() As Double
     Property HeadMinorRadius() As Double
     Property HeadMajorRadius() As Double
@@ -351,6 +351,6 @@ Public Interface IADPAdorner
     ''' Read-only here, so the adorned ADP cannot be reassigned through this interface.
     ''' </summary>
     ReadOnly Property AdorningADP As AAdvacnedDrawingParametric
-    ' Members its implementers implement (missing from the first commit's declaration).
+    ' Members its implementers implement.
     Function Clone(SourceAdorningADP As AAdvacnedDrawingParametric) As AAdvacnedDrawingParametric
 End Interface

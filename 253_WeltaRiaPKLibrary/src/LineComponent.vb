@@ -56,14 +56,13 @@ Public Class LineComponent
     ''' this class. This constructor leaves color, ID and location at their defaults.
     ''' </summary>
     ''' <summary>
-    ''' A line that goes on from where PreviousComponent ends (the shapes build their outlines so, side by side). Missing
-    ''' from the first commit; written from its callers.
+    ''' A line that goes on from where PreviousComponent ends (the shapes build their outlines so, side by side).
     ''' </summary>
     Public Sub New(ByVal PreviousComponent As IComponent, ByVal NewEndPoint As PointD, ByVal NewComponentLocation As ComponentLocations, Optional ByVal KeepColorWhenSelected As Boolean = False)
         Me.New(PreviousComponent.EndPoint, NewEndPoint, NewComponentLocation, KeepColorWhenSelected)
     End Sub
 
-    ''' <summary>A copy of a line component (AAdvacnedDrawingParametric copies the components it intersects). Missing from the first commit.</summary>
+    ''' <summary>A copy of a line component (AAdvacnedDrawingParametric copies the components it intersects).</summary>
     Public Sub New(ByVal SourceComponent As IComponent)
         Me.New(SourceComponent.StartPoint, SourceComponent.EndPoint, SourceComponent.ComponentLocation)
     End Sub

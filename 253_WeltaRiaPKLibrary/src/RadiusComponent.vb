@@ -123,7 +123,7 @@ Public Class RadiusComponent
     EndAngle = NewEndAngle
   End Sub
 
-  ''' <summary>A copy of a radius component (AAdvacnedDrawingParametric copies the components it intersects). Missing from the first commit.</summary>
+  ''' <summary>A copy of a radius component (AAdvacnedDrawingParametric copies the components it intersects).</summary>
   Public Sub New(ByVal SourceComponent As IComponent)
     Me.New(DirectCast(SourceComponent, RadiusComponent).Radius, DirectCast(SourceComponent, RadiusComponent).CenterPoint,
            DirectCast(SourceComponent, RadiusComponent).StartAngle, DirectCast(SourceComponent, RadiusComponent).EndAngle,

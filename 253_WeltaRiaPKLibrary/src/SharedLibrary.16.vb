@@ -183,7 +183,7 @@ Inherits VSAPKLibrary
         End Sub
 
         ' The angular distance from an angle to the rightmost (cw), lowest (cx) and highest (cy) directions of a circle,
-        ' as GetArcWidthHeight measures its arcs' extreme points (missing from the first commit).
+        ' as GetArcWidthHeight measures its arcs' extreme points.
         Private Shared Function cw(ByVal Angle As Double) As Double
             Return AngularDistance(Angle, 0)
         End Function

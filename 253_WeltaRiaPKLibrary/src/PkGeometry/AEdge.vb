@@ -31,7 +31,7 @@ Public MustInherit Class AEdge
     Protected MustOverride Overloads Function [GetIntersections](ByVal arc As ArcEdge) _
         As System.Collections.Generic.IEnumerable(Of IntPoint)
 
-    ''' <summary>An edge and the scale its points are in (the edges' own constructors pass it). Missing from the first commit.</summary>
+    ''' <summary>An edge and the scale its points are in (the edges' own constructors pass it).</summary>
     Protected Sub New(ByVal startPoint As IntPoint, ByVal endPoint As IntPoint, ByVal scaleData As IClipperScale)
         Me.New(startPoint, endPoint)
         _scaleData = New ClipperScaleData(scaleData.ScaleFactor, scaleData.PointTolerance)

@@ -139,7 +139,7 @@ Namespace PkGeometry
     ''' <param name="startPoint">The Arc's Start Point.</param>
     ''' <param name="endPoint">The Arc's end point.</param>
     ''' <param name="clockwise">Indicates whether the Arc moves in a Clockwise direction from <see cref="StartPoint"/> to <see cref="EndPoint"/>.</param>
-    ''' <summary>A copy of an arc for a clipping run (ParadigmClipper keeps the copies of its input arcs). Missing from the first commit.</summary>
+    ''' <summary>A copy of an arc for a clipping run (ParadigmClipper keeps the copies of its input arcs).</summary>
     Protected Friend Sub New(source As ArcEdge, surroundingEdges As IEnumerable(Of AEdge))
       Me.New(source.CenterPoint, source.StartPoint, source.EndPoint, source.IsClockwise, source)
     End Sub

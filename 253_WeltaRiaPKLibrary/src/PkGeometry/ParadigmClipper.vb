@@ -76,12 +76,12 @@ Namespace PkGeometry
             MyBase.New(0)
         End Sub
 
-        ''' <summary>A clipper in the scale of that measurement system (GetScaleFactor) and the default tolerance. Missing from the first commit.</summary>
+        ''' <summary>A clipper in the scale of that measurement system (GetScaleFactor) and the default tolerance.</summary>
         Public Sub New(measurementType As ManufacturerMeasurementTypes)
             Me.New(New ClipperScaleData(GetScaleFactor(measurementType)))
         End Sub
 
-        ''' <summary>A clipper working in the scale and tolerance of clipperInfo (the offsetter and the shape builders make theirs so). Missing from the first commit.</summary>
+        ''' <summary>A clipper working in the scale and tolerance of clipperInfo (the offsetter and the shape builders make theirs so).</summary>
         Public Sub New(clipperInfo As IClipperScale)
             Me.New()
             _scaleData = New ClipperScaleData(clipperInfo.ScaleFactor, clipperInfo.PointTolerance)
