@@ -1,4 +1,4 @@
-// The binary serialization the drawing primes, layers and containers rest on (missing from the first commit):
+// The binary serialization the drawing primes, layers and containers rest on:
 // the base classes that hand a shared writer down. The writer and reader are WebCommon's (011), which the part's
 // files reach under their short names by the aliases below.
 global using SerializationWriter = global::WeltaRia.WebCommon.SerializationWriter;

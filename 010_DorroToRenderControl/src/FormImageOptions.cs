@@ -1,4 +1,4 @@
-// The options dialog shown before the drawing is saved as an image (missing from the first commit):
+// The options dialog shown before the drawing is saved as an image:
 // black and white, and whether dimension lines are drawn.
 using System.Windows.Forms;
 

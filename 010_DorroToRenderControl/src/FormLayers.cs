@@ -1,4 +1,4 @@
-// The layers dialog the drawing's context menu opens (missing from the first commit): one check box per
+// The layers dialog the drawing's context menu opens: one check box per
 // layer (LayerTag); a change of a check sets the layer's visibility at once and raises LayersChanged.
 using System;
 using System.Collections;

@@ -1,5 +1,4 @@
-// The contract of the DXF exporter that RenderDXF.DrawVdDXF loads by name from the VectorDrawLib assembly
-// (missing from the first commit).
+// The contract of the DXF exporter that RenderDXF.DrawVdDXF loads by name from the VectorDrawLib assembly.
 using System.Collections;
 
 namespace DorroTo.RenderControl

@@ -1,4 +1,4 @@
-// The rest of HashCalculation (missing from the first commit): the seeded hash over a byte array, with the
+// The rest of HashCalculation: the seeded hash over a byte array, with the
 // mixing constants m and r declared beside Hash(byte[]).
 namespace DorroTo.RenderControl.Primes
 {

@@ -1,5 +1,5 @@
-// The intersection, on-arc, extension, gap-closing and closed-area helpers of PrimeHelper that its other pieces call
-// (missing from the first commit). Arc angles are raw degrees, counter-clockwise from +X.
+// The intersection, on-arc, extension, gap-closing and closed-area helpers of PrimeHelper that its other pieces call.
+// Arc angles are raw degrees, counter-clockwise from +X.
 // IntersectPoint: OnOne = only p1 is a crossing, OnTwo = only p2, OnBoth = p1 and p2, None = no crossing.
 using System;
 using System.Collections;

@@ -1,4 +1,4 @@
-// The strongly typed strings of the drawing control (missing from the first commit), read from Strings.resx.
+// The strongly typed strings of the drawing control, read from Strings.resx.
 namespace DorroTo.RenderControl.RenderControlResources
 {
     using System.Globalization;

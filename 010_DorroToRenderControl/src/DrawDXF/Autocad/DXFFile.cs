@@ -1,4 +1,4 @@
-// The DXF file reader (missing from the first commit): splits the group-code pairs of a file into its sections
+// The DXF file reader: splits the group-code pairs of a file into its sections
 // and fills the table records and entities of the TABLES and ENTITIES sections through their Fill methods.
 using System;
 using System.Collections;

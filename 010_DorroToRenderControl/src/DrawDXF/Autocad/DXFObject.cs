@@ -1,4 +1,4 @@
-// The DXF reading model (missing from the first commit): one group-code/value pair of a file, the list of them,
+// The DXF reading model: one group-code/value pair of a file, the list of them,
 // one field of a table record or entity, and the fields every entity shares.
 using System.Collections;
 
