@@ -7,9 +7,8 @@ using WeltaRia.UI;
 namespace WeltaRia.DEC
 {
 	/// <summary>
-	/// The dialog a CustomA property row opens to pick a standard (declared nowhere in the first commit; written from
-	/// its callers in the window and window set controls): the row's standards listed in a StandardControl, OK and
-	/// Cancel. SelectedStandard is the one the user chose.
+	/// The dialog a CustomA property row opens to pick a standard (used by the window and window set controls): the
+	/// row's standards listed in a StandardControl, OK and Cancel. SelectedStandard is the one the user chose.
 	/// </summary>
 	public class CustomA : Form
 	{

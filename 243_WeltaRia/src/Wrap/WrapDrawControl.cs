@@ -8,9 +8,9 @@ using WeltaRia;
 namespace WeltaRia.Wrap
 {
     /// <summary>
-    /// The wrapping's drawing (declared nowhere in the first commit; written from the DEC screen's calls, after the
-    /// window group's DrawControl): the selected mull group's drawing in a render control. Updates wait while they are
-    /// skipped, and one asked for while the control is hidden runs when it is shown again.
+    /// The wrapping's drawing (used by the DEC screen, like the window group's DrawControl): the selected mull group's
+    /// drawing in a render control. Updates wait while they are skipped, and one asked for while the control is hidden
+    /// runs when it is shown again.
     /// </summary>
     public class WrapDrawControl : UserControl
     {

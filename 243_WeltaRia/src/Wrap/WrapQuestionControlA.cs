@@ -6,9 +6,9 @@ using WeltaRia.BusinessLogic;
 namespace WeltaRia.Wrap
 {
     /// <summary>
-    /// The older window control's Wrap tab (declared nowhere in the first commit; written from WindowControl's calls):
-    /// the wrapping questions of the active mull group, shown by a WrapQuestionControlB. Making a mull group active
-    /// reports its index through TabChanged; an answer the wrapping logic takes raises PropertyChanged.
+    /// The older window control's Wrap tab (used by WindowControl): the wrapping questions of the active mull group,
+    /// shown by a WrapQuestionControlB. Making a mull group active reports its index through TabChanged; an answer the
+    /// wrapping logic takes raises PropertyChanged.
     /// </summary>
     public class WrapQuestionControlA : UserControl
     {

@@ -10,9 +10,8 @@ namespace WeltaRia.Wrap
 {
     /// <summary>
     /// The wrapping questions of one mull group of a window group in a property control, with the line item comment
-    /// (declared nowhere in the first commit; written from its callers in WeltaRia.DEC and DECGraphic and from the
-    /// wrapping rows of WindowQuestionControlB). An answer goes to the wrapping business logic, which raises
-    /// PropertyChanged when it takes it.
+    /// (used by WeltaRia.DEC and DECGraphic; its rows answer as the wrapping rows of WindowQuestionControlB do). An
+    /// answer goes to the wrapping business logic, which raises PropertyChanged when it takes it.
     /// </summary>
     public class WrapQuestionControlB : UserControl
     {
