@@ -1,5 +1,5 @@
-// ZALDETIAVendorTBox: missing from the first commit; written from its callers (DealerVendorRemoteDataAccess): runs the
-// thread that waits on a vendor system behind the modal ZALDETIAThreadBox, whose caption names the vendor at work.
+// ZALDETIAVendorTBox, used by DealerVendorRemoteDataAccess: runs the thread that waits on a vendor system behind the
+// modal ZALDETIAThreadBox, whose caption names the vendor at work.
 using System.Threading;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary;
