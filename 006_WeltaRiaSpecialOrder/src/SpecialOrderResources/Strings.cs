@@ -1,6 +1,5 @@
-// Strings: the special order screens' texts. The class and its .resx are missing from the first commit; written from the
-// callers: one property per name they read, each text spelled out from its name (with {0} where callers format it, and the
-// spaces where they join texts around a value).
+// Strings: the special order screens' texts, one property per name the callers read, each text spelled out from its name
+// (with {0} where callers format it, and the spaces where they join texts around a value).
 namespace SpecialOrderResources
 {
     public class Strings
