@@ -2,7 +2,7 @@ namespace WeltaRia.Tracking.Properties {
     /// <summary>
     ///   A strongly-typed resource class, for looking up localized strings, etc.
     /// </summary>
-    // The part's resources: the path bar's arrow image (a blank placeholder, the image is missing from the first commit).
+    // The part's resources: the path bar's arrow image (a blank placeholder).
     [global::System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "16.0.0.0")]
     [global::System.Diagnostics.DebuggerNonUserCodeAttribute()]
     [global::System.Runtime.CompilerServices.CompilerGeneratedAttribute()]
