@@ -1,6 +1,5 @@
 ''' <summary>
 ''' The grille applications that CSSharedFunctions codes by id (AGrilleApp.GAI): GH<n> is grille application n.
-''' Declared nowhere in the first commit; written from its callers.
 ''' </summary>
 Public Enum GAI
     GH0 = 0
