@@ -1,7 +1,7 @@
 ''' <summary>
-''' The series whose descriptions Description words apart (Window.SeriesID). Declared nowhere in the first commit: written
-''' from its callers. The series table gives their IDs and the first commit names none, so each stands at -1, which no
-''' window's series carries: their own wording stays off until the IDs are filled in.
+''' The series whose descriptions Description words apart (Window.SeriesID). The series table gives their IDs and none is
+''' named here, so each stands at -1, which no window's series carries: their own wording stays off until the IDs are
+''' filled in.
 ''' </summary>
 Friend NotInheritable Class SeriesIDs
     Public Const InnovaLowHCorrectSeriesID1 As Integer = -1
