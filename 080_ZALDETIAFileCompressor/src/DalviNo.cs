@@ -1,4 +1,4 @@
-// DalviNo: missing from the first commit; written from its caller (009 FormSendFiles, which sends the support files).
+// DalviNo, used by 009 FormSendFiles, which sends the support files.
 // The file compressor: zips a folder into <folder>.zip and, when asked, base64-encodes it into <folder>.zip.b64.
 using System;
 using System.IO;
