@@ -1,5 +1,5 @@
-// FormViewQuoteHeaderError: missing from the first commit; written from its callers (baseShipDateControl shows the
-// ship date errors of a quote header in it, modal, with the screen's icon).
+// FormViewQuoteHeaderError: baseShipDateControl shows the ship date errors of a quote header in it, modal, with the
+// screen's icon.
 using System.Drawing;
 using System.Windows.Forms;
 

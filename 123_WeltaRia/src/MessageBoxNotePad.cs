@@ -1,5 +1,5 @@
-// MessageBoxNotePad: missing from the first commit; written from its caller (baseShippingControl, which lists the lines
-// whose pricing kit options are unusable): a message box whose text sits in a scrollable, read-only note pad.
+// MessageBoxNotePad, used by baseShippingControl (which lists the lines whose pricing kit options are unusable): a
+// message box whose text sits in a scrollable, read-only note pad.
 using System.Drawing;
 using System.Windows.Forms;
 

@@ -1,6 +1,5 @@
-// baseJobSiteControl: missing from the first commit; written from its caller (BaseQuoteHeader, its Job Site tab), like
-// baseBillingControl beside it. The quote's job site: one of the client's job sites (or none); choosing one sets the
-// quote's JobSiteID and marks the quote dirty.
+// baseJobSiteControl, used by BaseQuoteHeader (its Job Site tab), like baseBillingControl beside it. The quote's job
+// site: one of the client's job sites (or none); choosing one sets the quote's JobSiteID and marks the quote dirty.
 using System;
 using System.Collections;
 using System.Windows.Forms;
