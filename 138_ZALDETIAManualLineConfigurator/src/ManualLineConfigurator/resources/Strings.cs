@@ -1,5 +1,5 @@
-// Strings: the manual line's validation texts. The class and its .resx are missing from the first commit; written from
-// the callers: one property per name they read, each text spelled out from its name (with {0} where callers format it).
+// Strings: the manual line's validation texts, one property per name the callers read, each text spelled out from its
+// name (with {0} where callers format it).
 namespace ManualLineConfigurator.resources
 {
     internal class Strings
