@@ -1,4 +1,4 @@
-// LockPricingHelpers: missing from the first commit; written from its callers (233 PricingGlobalChanges, 078 MasterControlQoute):
+// LockPricingHelpers, used by 233 PricingGlobalChanges and 078 MasterControlQoute:
 // whether a pricing change reprices a line of the given configurator type, which matters for lines with locked manufacturer prices.
 using ZALDETIA.CommonLibrary;
 

@@ -1,5 +1,5 @@
-// StartTaskResult, QuoteTaskStatusResult: missing from the first commit; written from their callers (WorkflowHelperShared,
-// 078's workflow controls): the outcome of completing a workflow task, with the message to show.
+// StartTaskResult, QuoteTaskStatusResult, used by WorkflowHelperShared and 078's workflow controls: the outcome of
+// completing a workflow task, with the message to show.
 using ZALDETIA.CommonLibrary;
 
 namespace ZALDETIA.HelperClasses

@@ -1,6 +1,6 @@
-// ICustomProcess, ICustomProcessReadOnly, ICustomProcessForOrdering, OnQuoteReadyForOrder: missing from the first commit;
-// written from their callers (078 CustomItemsControl, FormSpecialOrder, FormSpecialOrderReadOnly; 009 Form1; 154 EditItemShared):
-// the contract of a special-order (custom process) form, built in or loaded from AppConfig.SpecialOrderAssembly.
+// ICustomProcess, ICustomProcessReadOnly, ICustomProcessForOrdering, OnQuoteReadyForOrder (used by 078 CustomItemsControl,
+// FormSpecialOrder, FormSpecialOrderReadOnly; 009 Form1; 154 EditItemShared): the contract of a special-order (custom
+// process) form, built in or loaded from AppConfig.SpecialOrderAssembly.
 // Here and not in 078: 154 (which 078 uses) names them too.
 using System;
 using ZALDETIA.ApplicationConfiguration.CustomProcess;

@@ -1,5 +1,5 @@
-// SpecialOrderShared: missing from the first commit; written from its callers (009 Form1, CopyLIToQuoteShared,
-// FormTouchQuoteAssessments; 154 EditItemShared): what a copy of special-order lines does with their approval and BOM.
+// SpecialOrderShared (used by 009 Form1, CopyLIToQuoteShared, FormTouchQuoteAssessments; 154 EditItemShared): what a
+// copy of special-order lines does with their approval and BOM.
 // Here and not in 009: 154 (which 009 uses) names it too.
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;

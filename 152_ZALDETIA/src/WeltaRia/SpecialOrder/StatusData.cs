@@ -1,5 +1,5 @@
-// StatusData, StatusDataDynamic: missing from the first commit; written from their callers (FormSpecialOrderList's step
-// filter, FormLISelect): a custom process step a user may work on, as an item of a list (shown by its waiting name).
+// StatusData, StatusDataDynamic, used by FormSpecialOrderList's step filter and FormLISelect: a custom process step a
+// user may work on, as an item of a list (shown by its waiting name).
 using ZALDETIA.ApplicationConfiguration.CustomProcess;
 using ZALDETIA.CommonLibrary.Quotation;
 
