@@ -1,6 +1,6 @@
-// ContactsControl: missing from the first commit; written from its caller (078 QuoteHeaderControl2, the quote's customer
-// panel): the quote's contact in tabs (general, shipping, billing, job info, comment). Typing marks the quote dirty and
-// reports the field; Find/Edit buttons raise FindContactClicked/EditContactClicked for the header to handle.
+// ContactsControl, used by 078 QuoteHeaderControl2 (the quote's customer panel): the quote's contact in tabs (general,
+// shipping, billing, job info, comment). Typing marks the quote dirty and reports the field; Find/Edit buttons raise
+// FindContactClicked/EditContactClicked for the header to handle.
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;

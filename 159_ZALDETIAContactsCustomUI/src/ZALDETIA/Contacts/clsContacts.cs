@@ -1,6 +1,6 @@
-// clsContacts: missing from the first commit; written from its callers (009 Form1, ContactUserControl, QuoteControl,
-// QuoteBusinessLogic; 078 QuoteHeaderControl2, NewQuoteContactDriven, MasterControl): the contacts (clients) kept in the
-// local database, with the edit form (frmContacts) for adding and editing one, and the sync with a shared contact database.
+// clsContacts (used by 009 Form1, ContactUserControl, QuoteControl, QuoteBusinessLogic; 078 QuoteHeaderControl2,
+// NewQuoteContactDriven, MasterControl): the contacts (clients) kept in the local database, with the edit form
+// (frmContacts) for adding and editing one, and the sync with a shared contact database.
 using System;
 using System.Collections;
 using System.Drawing;

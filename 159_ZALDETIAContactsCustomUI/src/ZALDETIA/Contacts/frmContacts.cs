@@ -1,6 +1,6 @@
-// frmContacts: missing from the first commit; written from its callers (078 QuoteHeaderControl2, clsContacts): the form
-// that shows one contact (ContactsData) for adding or editing; OK keeps the changes. An optional extra button (such as
-// "New Quote...") also closes it with OK and sets ExtraButtonClicked.
+// frmContacts, used by 078 QuoteHeaderControl2 and clsContacts: the form that shows one contact (ContactsData) for
+// adding or editing; OK keeps the changes. An optional extra button (such as "New Quote...") also closes it with OK
+// and sets ExtraButtonClicked.
 using System;
 using System.Drawing;
 using System.Windows.Forms;
