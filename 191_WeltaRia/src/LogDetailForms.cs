@@ -1,6 +1,5 @@
-// The two detail windows the server log viewers open, missing from the first commit; written from their callers:
-// HashCodeLog's "Diff XML" (the saved XML of two hash code audit records of a line, compared line by line) and
-// RemotingFunctionLogViewer's detail of one logged name/value pair.
+// The two detail windows the server log viewers open: HashCodeLog's "Diff XML" (the saved XML of two hash code audit
+// records of a line, compared line by line) and RemotingFunctionLogViewer's detail of one logged name/value pair.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
