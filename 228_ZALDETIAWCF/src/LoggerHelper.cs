@@ -1,5 +1,5 @@
-// LoggerHelper: missing from the first commit; written from its callers (the message loggers' static constructors):
-// the Common.Logging logger of a type, as the logging configuration sets it up (log4net's when its adapter is set).
+// LoggerHelper, used by the message loggers' static constructors: the Common.Logging logger of a type, as the logging
+// configuration sets it up (log4net's when its adapter is set).
 using System;
 using Common.Logging;
 
