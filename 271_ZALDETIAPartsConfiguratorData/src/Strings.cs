@@ -1,5 +1,5 @@
-// Strings: missing from the first commit (DataAccessCommon reads these three); the part's resource class, looked up in
-// Strings.resx (manifest ZALDETIA.PartsConfigurator.Data.resources.Strings) like the other parts' Strings classes.
+// Strings (DataAccessCommon reads these three): the part's resource class, looked up in Strings.resx (manifest
+// ZALDETIA.PartsConfigurator.Data.resources.Strings) like the other parts' Strings classes.
 namespace ZALDETIA.PartsConfigurator.Data
 {
     internal class Strings
