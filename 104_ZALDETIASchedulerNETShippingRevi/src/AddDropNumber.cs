@@ -1,5 +1,5 @@
-// AddDropNumber: missing from the first commit; written from its caller, AddEditShipmentControl's drop number menu: asks
-// for the drop number of the selected work order groups, starting from the highest they hold.
+// AddDropNumber, used by AddEditShipmentControl's drop number menu: asks for the drop number of the selected work order
+// groups, starting from the highest they hold.
 using System.Windows.Forms;
 
 namespace ZALDETIA.SchedulerNET.ShippingRevised

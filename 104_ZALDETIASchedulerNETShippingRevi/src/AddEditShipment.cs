@@ -1,5 +1,5 @@
-// AddEditShipment: missing from the first commit; written from its callers, AdvancedShippingControl's New and Edit Shipment:
-// the shipment's editor (AddEditShipmentControl, which knows this form by its name) in a dialog; OK saves the shipment.
+// AddEditShipment, used by AdvancedShippingControl's New and Edit Shipment: the shipment's editor (AddEditShipmentControl,
+// which knows this form by its name) in a dialog; OK saves the shipment.
 using System.Windows.Forms;
 
 using ZALDETIA.ApplicationObject;

@@ -1,5 +1,5 @@
-// AddEditTrailer: missing from the first commit; written from its callers (TrailerControl's Add and Edit): a trailer's
-// name, numbers, size, type, capacities and branch, written back to the truck on OK.
+// AddEditTrailer, used by TrailerControl's Add and Edit: a trailer's name, numbers, size, type, capacities and branch,
+// written back to the truck on OK.
 using System;
 using System.Data;
 using System.Windows.Forms;

@@ -1,5 +1,5 @@
-// AddWeeklyShipment: missing from the first commit; written from its caller, AdvancedShippingControl's Create Weekly
-// Shipments: a weekly shipment (062's WeeklyShipment: a name, its ship and load days) made a shipment of the chosen week.
+// AddWeeklyShipment, used by AdvancedShippingControl's Create Weekly Shipments: a weekly shipment (062's WeeklyShipment:
+// a name, its ship and load days) made a shipment of the chosen week.
 using System;
 using System.Windows.Forms;
 

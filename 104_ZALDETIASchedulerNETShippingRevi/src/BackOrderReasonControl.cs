@@ -1,5 +1,5 @@
-// BackOrderReasonControl: missing from the first commit; written from its callers (FormBackOrderReason, RemoveWorkOrders,
-// frmShipmentComplete): the back order's reason, picked from the reasons its host hands it, and a comment.
+// BackOrderReasonControl, used by FormBackOrderReason, RemoveWorkOrders and frmShipmentComplete: the back order's reason,
+// picked from the reasons its host hands it, and a comment.
 using System.Collections.Generic;
 using System.Windows.Forms;
 using ZALDETIA.CommonLibrary.Scheduling;

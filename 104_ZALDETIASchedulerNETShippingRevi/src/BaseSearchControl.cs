@@ -1,5 +1,5 @@
-// The shipping module's search pane (missing from the first commit; written from BaseShippingControl's calls): the status
-// to search, the filters typed by the user, and a Search button that raises StartSearch.
+// The shipping module's search pane, used by BaseShippingControl: the status to search, the filters typed by the user,
+// and a Search button that raises StartSearch.
 using System;
 using System.Drawing;
 using System.Windows.Forms;

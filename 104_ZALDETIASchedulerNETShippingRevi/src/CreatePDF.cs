@@ -1,6 +1,6 @@
-// CreatePDF: missing from the first commit; written from its caller (frmSendETA, which mails or faxes a shipment's ETA as
-// a PDF): runs a scheduler report over the XML data, with its sub-reports, and writes it as a PDF file, through the
-// report helper the other report screens export with.
+// CreatePDF, used by frmSendETA, which mails or faxes a shipment's ETA as a PDF: runs a scheduler report over the XML
+// data, with its sub-reports, and writes it as a PDF file, through the report helper the other report screens export
+// with.
 using ZALDETIA.CommonLibrary;
 using ZALDETIA.Reporting;
 

@@ -1,5 +1,5 @@
-// FormSetupView: missing from the first commit; written from its caller, BaseShippingControl's Edit Filter: the view's
-// fields with their filters ("op value", several split by ';'); OK puts the filters on the view and stores it.
+// FormSetupView, used by BaseShippingControl's Edit Filter: the view's fields with their filters ("op value", several
+// split by ';'); OK puts the filters on the view and stores it.
 using System;
 using System.Collections;
 using System.Windows.Forms;

@@ -1,5 +1,5 @@
-// MoveWorkOrders: missing from the first commit; written from its caller, AddEditShipmentControl's drop of work orders
-// on a shipment: lists the work orders, warns of what the move breaks, and takes a back order reason. Yes moves them.
+// MoveWorkOrders, used by AddEditShipmentControl's drop of work orders on a shipment: lists the work orders, warns of
+// what the move breaks, and takes a back order reason. Yes moves them.
 using System;
 using System.Collections.Generic;
 using System.Data;

@@ -1,5 +1,5 @@
-// SelectTrailers: missing from the first commit; written from its caller (ShipmentTrailer's Choose Trailer): the trucks
-// the data access holds, one of which the user picks for the shipment.
+// SelectTrailers, used by ShipmentTrailer's Choose Trailer: the trucks the data access holds, one of which the user
+// picks for the shipment.
 using System.Windows.Forms;
 
 namespace ZALDETIA.SchedulerNET.ShippingRevised

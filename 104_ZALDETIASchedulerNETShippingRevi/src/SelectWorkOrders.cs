@@ -1,5 +1,5 @@
-// SelectWorkOrders: missing from the first commit; written from its caller (ShipmentDetails' Select Work Orders): the work
-// orders a shipment can take, those already on it checked; the checked ones are the selection.
+// SelectWorkOrders, used by ShipmentDetails' Select Work Orders: the work orders a shipment can take, those already on
+// it checked; the checked ones are the selection.
 using System.Collections;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;

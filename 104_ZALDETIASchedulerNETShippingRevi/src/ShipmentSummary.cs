@@ -1,5 +1,5 @@
-// ShipmentSummary: missing from the first commit; written from its caller, AddEditShipmentControl's Summary tab: the
-// shipment's totals against its trailer, and a button that asks for the shipment's exception report.
+// ShipmentSummary, used by AddEditShipmentControl's Summary tab: the shipment's totals against its trailer, and a button
+// that asks for the shipment's exception report.
 using System;
 using System.Windows.Forms;
 

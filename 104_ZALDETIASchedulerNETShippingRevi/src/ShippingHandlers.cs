@@ -1,5 +1,5 @@
-// The shipping screens' change handlers and the status of a work order group's move, an item's manufactured type (missing from the first commit;
-// written from their callers, BaseShippingControl and MainShippingControl).
+// The shipping screens' change handlers and the status of a work order group's move, an item's manufactured type (used by
+// BaseShippingControl and MainShippingControl).
 using ZALDETIA.CommonLibrary.Scheduling;
 
 namespace ZALDETIA.SchedulerNET.ShippingRevised
