@@ -1,6 +1,6 @@
-// FormRestoreQuoteVerify: missing from the first commit; written from its caller (RestoreQuotesFromSQLArchive.
-// RestoreQuotesForExternalUsers: new FormRestoreQuoteVerify(quoteNumber, icon), ShowDialog, Result). Asks whether an
-// archived quote is restored: Restore, Restore All, Skip, Skip All (RestoreSkipResult).
+// FormRestoreQuoteVerify, used by RestoreQuotesFromSQLArchive.RestoreQuotesForExternalUsers (new
+// FormRestoreQuoteVerify(quoteNumber, icon), ShowDialog, Result). Asks whether an archived quote is restored: Restore,
+// Restore All, Skip, Skip All (RestoreSkipResult).
 using System;
 using System.Drawing;
 using System.Windows.Forms;

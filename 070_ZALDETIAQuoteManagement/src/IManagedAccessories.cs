@@ -1,5 +1,5 @@
-// IManagedAccessories: missing from the first commit; the managed accessories dialog the quote screen opens
-// (FormSeparateShipDates, or a configured custom class), with the members the quote screen calls on it.
+// IManagedAccessories: the managed accessories dialog the quote screen opens (FormSeparateShipDates, or a configured
+// custom class), with the members the quote screen calls on it.
 using System;
 using System.Collections.Generic;
 using System.Drawing;

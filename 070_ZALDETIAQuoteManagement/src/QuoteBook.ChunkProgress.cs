@@ -1,6 +1,6 @@
-// The handlers of the server's chunk progress that the quote actions subscribe to while they talk to the server (the
-// first commit lacks them): each moves the action's progress dialog (dah_TB) on its own thread, as
-// RestoreQuotesFromSQLArchive's do; a "disable cancel" turns the dialog's Cancel button off.
+// The handlers of the server's chunk progress that the quote actions subscribe to while they talk to the server: each
+// moves the action's progress dialog (dah_TB) on its own thread, as RestoreQuotesFromSQLArchive's do; a "disable
+// cancel" turns the dialog's Cancel button off.
 using ZALDETIA.CommonLibrary;
 
 namespace ZALDETIA.QuoteManagement

@@ -1,5 +1,5 @@
-// SetLockOutServiceEnum: missing from the first commit; written from its caller (FormSeparateShipDates): the positions of
-// cboLockOutService's two items, index 0 not locked out, 1 locked out (the same order as cboPackageSeparate's false/true).
+// SetLockOutServiceEnum, used by FormSeparateShipDates: the positions of cboLockOutService's two items, index 0 not
+// locked out, 1 locked out (the same order as cboPackageSeparate's false/true).
 namespace ZALDETIA.QuoteManagement
 {
     public enum SetLockOutServiceEnum
