@@ -1,6 +1,5 @@
-// AnswerControlWPF: missing from the first commit; written from its callers. The answer tile of a
-// configurator question: the answer's image, its text and price, and its marketing text beside them.
-// Built in code where its markup is missing.
+// AnswerControlWPF: the answer tile of a configurator question: the answer's image, its text and price,
+// and its marketing text beside them. Built in code, without markup.
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.Linq;

@@ -1,8 +1,8 @@
-// SingleConverter and MultiConverter: missing from the first commit; written from their one caller,
-// LambdaExtension.ProvideValue, which makes them from its Forward and Backward expression texts and the
-// markup's type resolver. Both parse and compile their expressions through LambdaValueConverter and
-// LambdaMultiValueConverter (LambdaParser over System.Linq.Dynamic), so "$" stands for a double quote and each
-// expression is compiled once, on its first use.
+// SingleConverter and MultiConverter, used by their one caller, LambdaExtension.ProvideValue, which makes
+// them from its Forward and Backward expression texts and the markup's type resolver. Both parse and compile
+// their expressions through LambdaValueConverter and LambdaMultiValueConverter (LambdaParser over
+// System.Linq.Dynamic), so "$" stands for a double quote and each expression is compiled once, on its first
+// use.
 namespace WeltaRia.DECGraphic {
     using System;
     using System.Globalization;

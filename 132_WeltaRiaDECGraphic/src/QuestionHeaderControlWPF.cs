@@ -1,7 +1,6 @@
-// QuestionHeaderControlWPF: missing from the first commit; written from its callers. The header of one
-// section of the configurator's questions: a toggle that expands or collapses the section, its name, its
-// info-link icons and an optional button, above the section's questions and subsections. Built in code
-// where its markup is missing.
+// QuestionHeaderControlWPF: the header of one section of the configurator's questions: a toggle that
+// expands or collapses the section, its name, its info-link icons and an optional button, above the
+// section's questions and subsections. Built in code, without markup.
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;

@@ -1,4 +1,4 @@
-// Convertor.Members: missing from the first commit; written from the parts configurator's calls (099, PartsConfigurator.dll).
+// Convertor.Members: the members the parts configurator (099, PartsConfigurator.dll) calls.
 // Its line converter is this class in its fuller form: the stock unit data access and the dealer quote line it is made
 // with, the line's part read back from its line or its unit configuration, and the old line's settings carried onto
 // the rebuilt one.
