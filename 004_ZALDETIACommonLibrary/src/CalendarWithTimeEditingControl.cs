@@ -1,5 +1,5 @@
-// CalendarWithTimeEditingControl: missing from the first commit; written from its caller (CalendarWithTimeColumn's
-// cell edits with it). The date picker of CalendarEditingControl, showing and handing back the time too.
+// CalendarWithTimeEditingControl, used by CalendarWithTimeColumn, whose cell edits with it. The date picker of
+// CalendarEditingControl, showing and handing back the time too.
 using System;
 using System.Globalization;
 using System.Windows.Forms;

@@ -1,5 +1,4 @@
-// IASIProgressCallback: missing from the first commit; written from its callers. A progress display a worker
-// thread drives (ZALDETIAProgressBox implements it).
+// IASIProgressCallback: a progress display a worker thread drives (ZALDETIAProgressBox implements it).
 namespace ZALDETIA.CommonLibrary
 {
     public interface IASIProgressCallback

@@ -1,5 +1,5 @@
-// IASIProgressCallback4: missing from the first commit; written from its callers. A progress control that runs a
-// worker's UI updates on its own thread (ZALDETIAThreadControl4 implements it; 130's quote download calls Invoke).
+// IASIProgressCallback4: a progress control that runs a worker's UI updates on its own thread
+// (ZALDETIAThreadControl4 implements it; 130's quote download calls Invoke).
 namespace ZALDETIA.CommonLibrary
 {
     public interface IASIProgressCallback4

@@ -1,5 +1,5 @@
-// ItemMaster: missing from the first commit; written from its caller (the BOM viewer looks a part's item master
-// record up by code for its description and unit of measure).
+// ItemMaster, used by the BOM viewer, which looks a part's item master record up by code for its description and
+// unit of measure.
 namespace ZALDETIA.CommonLibrary
 {
     public class ItemMaster

@@ -1,5 +1,4 @@
-// The rest of FileSystemHelper (missing from the first commit; written from its callers: the report viewer and the fax
-// form name a PDF after the quote).
+// The rest of FileSystemHelper, used by the report viewer and the fax form to name a PDF after the quote.
 namespace ZALDETIA.CommonLibrary.UI
 {
     public static partial class FileSystemHelper

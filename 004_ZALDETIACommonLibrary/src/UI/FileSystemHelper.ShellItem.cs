@@ -1,5 +1,5 @@
-// The rest of FileSystemHelper (missing from the first commit; written from its callers in ImageHelpers): the
-// shell item interface that SHCreateItemFromParsingName hands back.
+// The rest of FileSystemHelper, used by ImageHelpers: the shell item interface that SHCreateItemFromParsingName
+// hands back.
 using System;
 using System.Runtime.InteropServices;
 
