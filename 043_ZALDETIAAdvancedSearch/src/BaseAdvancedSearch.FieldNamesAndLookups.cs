@@ -1,5 +1,5 @@
-// The members of BaseAdvancedSearch that its pieces call and the first commit lacks: the names of the search fields
-// (FieldName, and FieldNameType to walk them), the lookups and filters the SQL, local and web searches share.
+// The members of BaseAdvancedSearch that its pieces call: the names of the search fields (FieldName, and
+// FieldNameType to walk them), the lookups and filters the SQL, local and web searches share.
 using System;
 using System.Text.RegularExpressions;
 using ZALDETIA.CommonLibrary;

@@ -1,4 +1,4 @@
-// ConnectionType: missing from the first commit; where a quote search runs (BaseAdvancedSearch picks it).
+// ConnectionType: where a quote search runs (BaseAdvancedSearch picks it).
 namespace ZALDETIA.AdvancedSearch
 {
     public enum ConnectionType

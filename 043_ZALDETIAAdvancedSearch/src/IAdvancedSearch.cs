@@ -1,5 +1,5 @@
-// IAdvancedSearch, IAdvancedLineItemSearch: missing from the first commit; the members the quote and line item
-// search screens call on BaseAdvancedSearch / BaseAdvancedLineItemSearch or on a configured custom search class.
+// IAdvancedSearch, IAdvancedLineItemSearch: the members the quote and line item search screens call on
+// BaseAdvancedSearch / BaseAdvancedLineItemSearch or on a configured custom search class.
 using System.Collections;
 using System.Data;
 using WeltaRia.WebCommon;

@@ -1,4 +1,4 @@
-// The search's string resources: missing from the first commit (its callers name them); values in Strings.resx.
+// The search's string resources, by the names its callers use; values in Strings.resx.
 namespace ZALDETIA.AdvancedSearch.BaseAdvancedSearchResources
 {
     internal class Strings
