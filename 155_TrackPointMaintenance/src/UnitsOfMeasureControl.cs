@@ -1,5 +1,5 @@
-// The item master's units of measure panel (missing from the first commit; written from its callers in
-// ItemMastersControl and the UnitsOfMeasure columns that TrackPointMaintenanceDataAccess loads and saves).
+// The item master's units of measure panel, used by ItemMastersControl, over the UnitsOfMeasure columns that
+// TrackPointMaintenanceDataAccess loads and saves.
 using System;
 using System.Data;
 using System.Linq;

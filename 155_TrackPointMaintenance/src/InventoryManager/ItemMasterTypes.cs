@@ -1,5 +1,5 @@
 // The inventory manager's item master and item location choices that the maintenance grids list and store (tinyint
-// columns of ItemMasters and ItemLocations): missing from the first commit; written from their callers here.
+// columns of ItemMasters and ItemLocations).
 // ManufacturedType's numbers are those 199's item search reads (0 MTS, 1 MTO, -1 neither).
 namespace ZALDETIA.InventoryManager
 {
