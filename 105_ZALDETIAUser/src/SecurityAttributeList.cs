@@ -1,5 +1,5 @@
-// SecurityAttributeList, SecurityAttribute: missing from the first commit; written from their callers (273's user save
-// parameters, 057 and 161: a user's or group's security settings, each a name with its value).
+// SecurityAttributeList, SecurityAttribute, used by 273's user save parameters, 057 and 161: a user's or group's
+// security settings, each a name with its value.
 using System.Collections.Generic;
 
 namespace ZALDETIA.User

@@ -1,6 +1,6 @@
-// UserSecurityParser: missing from the first commit; written from its callers (106 asks a user's merged security
-// document whether an action is allowed), with clsUser.ValidateSecurity's reading of an entry; ParseSecurityXML and
-// CreateSecurityXML from 057 and 161 (a user's or group's settings read and written back), as 214's client form reads them.
+// UserSecurityParser, used by 106 to ask a user's merged security document whether an action is allowed, reading an
+// entry as clsUser.ValidateSecurity does; ParseSecurityXML and CreateSecurityXML serve 057 and 161 (a user's or group's
+// settings read and written back), reading them as 214's client form does.
 using System.Text;
 using System.Xml;
 

@@ -1,4 +1,4 @@
-// clsUserList: missing from the first commit; written from its callers (106's AddUsersForContactSync).
+// clsUserList, used by 106's AddUsersForContactSync.
 using System.Collections.Generic;
 
 namespace ZALDETIA.User
