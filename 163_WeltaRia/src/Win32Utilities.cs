@@ -1,6 +1,5 @@
-// Win32Utilities: missing from the first commit; written from its callers (ReportOutOfProcessLogic brings the
-// report viewer's print dialog to the front). Where user32 is missing (Mono on Linux) no window is found and
-// nothing is moved.
+// Win32Utilities, used by ReportOutOfProcessLogic to bring the report viewer's print dialog to the front. Where
+// user32 is missing (Mono on Linux) no window is found and nothing is moved.
 using System;
 using System.Runtime.InteropServices;
 using System.Text;

@@ -1,5 +1,5 @@
-// Win32UtilitiesPublic: missing from the first commit; written from its caller (the report viewer program puts its
-// window under the quoting client's window). Where user32 is missing (Mono on Linux) the window stays top-level.
+// Win32UtilitiesPublic, used by the report viewer program to put its window under the quoting client's window. Where
+// user32 is missing (Mono on Linux) the window stays top-level.
 using System;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;

@@ -1,5 +1,5 @@
-// ReportHelper: missing from the first commit; written from its callers (the report viewers release their report
-// through it before the viewer control; the report viewer program and 174 print and export through it).
+// ReportHelper, used by the report viewers, which release their report through it before the viewer control; the
+// report viewer program and 174 print and export through it.
 using ZALDETIA.ActiveReports;
 
 namespace ZALDETIA.Reporting
