@@ -1,5 +1,5 @@
-// DiscountInfoComparer: missing from the first commit; written from its caller (UserManagementDataAccessGeneral sorts a
-// client's discounts with it before returning them): the discounts in the order of their names.
+// DiscountInfoComparer, used by UserManagementDataAccessGeneral, which sorts a client's discounts with it before
+// returning them: the discounts in the order of their names.
 using System;
 using System.Collections;
 using ZALDETIA.CommonLibrary;

@@ -1,6 +1,6 @@
 // UpdatePasswordForUserInput / UpdatePasswordForUserOutput: the messages of the service's UpdatePasswordUserVersioned
-// call, missing from the first commit; written from their caller (UserManagementDataAccess.DoUpdatePassword) in the
-// form of the other input/output messages (UserSimpleInputParams, FillUserOutput).
+// call, used by UserManagementDataAccess.DoUpdatePassword, in the form of the other input/output messages
+// (UserSimpleInputParams, FillUserOutput).
 using System;
 using System.Text;
 using System.Xml;
