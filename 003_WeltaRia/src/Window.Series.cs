@@ -5,7 +5,7 @@ namespace WeltaRia
         /// <summary>
         /// The series ids the brickmould PK library (184) compares a window's SeriesID with. ODYSSEY_ID and LUMA_ID are the ids
         /// 035's ProductSeriesIDs gives ODYSSEY and LUMA; the others are held by the product database, not by the checkout, and
-        /// take values below zero, which no series has. Declared nowhere in the first commit: written from its callers.
+        /// take values below zero, which no series has.
         /// </summary>
         public enum SERIES
         {

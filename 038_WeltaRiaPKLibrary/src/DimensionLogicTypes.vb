@@ -1,6 +1,6 @@
 ''' <summary>
 ''' SharedLibrary.DesiredSizeToleranceValidation's results as NonCS_DimensionLogic compares them: -1 too small, 0 within
-''' the tolerance, 1 too large. Declared nowhere in the first commit; written from those callers.
+''' the tolerance, 1 too large.
 ''' </summary>
 Public Enum eDesiredSizeValidationResults
     TooSmall = -1
@@ -9,8 +9,7 @@ Public Enum eDesiredSizeValidationResults
 End Enum
 
 ''' <summary>
-''' The answers of the Detail Definition dimension that NonCS_DimensionLogic names. Declared nowhere in the first commit;
-''' written from its caller.
+''' The answers of the Detail Definition dimension that NonCS_DimensionLogic names.
 ''' </summary>
 Public NotInheritable Class ExtendedDetailDefinitionTypes
     ''' <summary>The answer a shape that supports no detail definition takes; never offered while the dimension shows.</summary>

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The dimension and answer names that NonCS_CalcLimitations' rough opening checks (ValidateUserROWidth and
-''' ValidateUserROHeight) look up as Constants.X. Declared nowhere in the first commit: written from those callers, with
-''' the names the other PK libraries give these dimensions and answers.
+''' ValidateUserROHeight) look up as Constants.X, with the names the other PK libraries give these dimensions and
+''' answers.
 ''' </summary>
 Friend NotInheritable Class Constants
     ''' <summary>The windowset's tip-to-tip measurement type (049's TipToTipMeasurementTypeDimensionName).</summary>
