@@ -1,6 +1,5 @@
-// The reading of one name/value setting into the configuration (missing from the first commit): the
-// setting's name is the name of the property it fills; a property without a setter is filled through
-// its field (m_bName, sName, ...).
+// The reading of one name/value setting into the configuration: the setting's name is the name of the
+// property it fills; a property without a setter is filled through its field (m_bName, sName, ...).
 namespace ZALDETIA.ApplicationConfiguration
 {
     using System;

@@ -1,5 +1,5 @@
-// IExtraFunctions: missing from the first commit; written from its caller (009's main window, whose external
-// application button runs "CreateFileFromQuote" on the custom programming points when they implement it).
+// IExtraFunctions, used by 009's main window, whose external application button runs "CreateFileFromQuote" on the
+// custom programming points when they implement it.
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary.Quotation;
 

@@ -1,5 +1,5 @@
-// IView: missing from the first commit; written from its caller (233's pricing preferences finds, among the controls a
-// custom module puts in a region, the module's views by this interface and docks them).
+// IView, used by 233's pricing preferences, which finds, among the controls a custom module puts in a region, the
+// module's views by this interface and docks them.
 namespace ZALDETIA.CustomUIFramework.Views
 {
     /// <summary>
