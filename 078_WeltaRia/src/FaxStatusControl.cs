@@ -1,8 +1,7 @@
-// FaxStatusControl: missing from the first commit; written from its caller (MasterControl's fax tab: AppObject, then
-// Initialize(shown, quote, shown) on each display of a quote, and PrintQuote passed on to the host): the quote's entries in
-// the fax queue (queued and sent dates, the number or address, status, tries, error), read from the database for
-// manufacturers and through the remote data access for the others. Refresh reads them again; Print asks the host to print
-// (and so fax) the quote again.
+// FaxStatusControl, used by MasterControl's fax tab (AppObject, then Initialize(shown, quote, shown) on each display of a
+// quote, and PrintQuote passed on to the host): the quote's entries in the fax queue (queued and sent dates, the number or
+// address, status, tries, error), read from the database for manufacturers and through the remote data access for the
+// others. Refresh reads them again; Print asks the host to print (and so fax) the quote again.
 using System;
 using System.Windows.Forms;
 using ZALDETIA.ApplicationObject;

@@ -1,6 +1,6 @@
-// FormCustomerPaymentTerms: missing from the first commit; written from its caller (the billing tab's payment terms button,
-// MasterControlQuoteBillingInfo): the payment terms the client may be given (code and description), one to pick. OK with a
-// term picked returns OK and its ID in CustomerPaymentTermsID; a double click picks too.
+// FormCustomerPaymentTerms, opened by the billing tab's payment terms button (MasterControlQuoteBillingInfo): the payment
+// terms the client may be given (code and description), one to pick. OK with a term picked returns OK and its ID in
+// CustomerPaymentTermsID; a double click picks too.
 using System;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;

@@ -1,9 +1,9 @@
-// FormSelectTemplateOptions: missing from the first commit; written from its callers (CreateFromTemplateShared opens it
-// when a new quote comes from a template with options, 009's FormLISelect to change the options of a quote made from one):
-// the template and its options as a tree of check boxes. OK writes the checks back into TemplateInfo.Selected (and the
-// roll-up choice into RolledUp); the callers then add the selected options' lines. An option marked not selectable keeps
-// its check; an option can only be checked under a checked parent. When changing a quote's options the roll-up choice
-// stays as the quote has it (its contract adjustment lines were made that way).
+// FormSelectTemplateOptions (CreateFromTemplateShared opens it when a new quote comes from a template with options, 009's
+// FormLISelect to change the options of a quote made from one): the template and its options as a tree of check boxes. OK
+// writes the checks back into TemplateInfo.Selected (and the roll-up choice into RolledUp); the callers then add the
+// selected options' lines. An option marked not selectable keeps its check; an option can only be checked under a checked
+// parent. When changing a quote's options the roll-up choice stays as the quote has it (its contract adjustment lines were
+// made that way).
 using System;
 using System.Drawing;
 using System.Windows.Forms;

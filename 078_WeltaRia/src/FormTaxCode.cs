@@ -1,6 +1,6 @@
-// FormTaxCode: missing from the first commit; written from its caller (the billing tab's tax code button,
-// MasterControlQuoteBillingInfo): the client's active tax codes (code and description), one to pick. OK with a code picked
-// returns OK and the code in TaxCodeObject (the billing tab takes its rate from it); a double click picks too.
+// FormTaxCode, opened by the billing tab's tax code button (MasterControlQuoteBillingInfo): the client's active tax codes
+// (code and description), one to pick. OK with a code picked returns OK and the code in TaxCodeObject (the billing tab
+// takes its rate from it); a double click picks too.
 using System;
 using ZALDETIA.ApplicationObject;
 using ZALDETIA.CommonLibrary;

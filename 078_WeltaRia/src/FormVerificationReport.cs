@@ -1,8 +1,8 @@
-// FormVerificationReport: the quote verification report, missing from the first commit; written from its callers (the line
-// items toolbar's Verify button hands DisplayVerificationReport to 152's QuoteVerificationHelper.CompleteVerification;
-// 186's older helper shows the same window): the lines whose verification could be completed and those that could not.
-// Done (OK) lets the helper commit the completed lines; Cancel or closing does not. With no brand filtering every line can
-// be completed, so no report is shown and the result counts as accepted.
+// FormVerificationReport: the quote verification report (the line items toolbar's Verify button hands
+// DisplayVerificationReport to 152's QuoteVerificationHelper.CompleteVerification; 186's older helper shows the same
+// window): the lines whose verification could be completed and those that could not. Done (OK) lets the helper commit the
+// completed lines; Cancel or closing does not. With no brand filtering every line can be completed, so no report is shown
+// and the result counts as accepted.
 using System;
 using System.Collections.Generic;
 using System.Drawing;

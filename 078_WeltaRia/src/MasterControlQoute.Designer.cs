@@ -1,6 +1,7 @@
-// MasterControlQoute.Designer: the designer's field declarations, missing from the first commit; one per control that
-// InitializeComponent (MasterControlQoute.InitializeComponent.cs) creates, typed as it creates it (tsbtnPriceBook and
-// tsmiGlobalInstallationCharges are declared in MasterControlQoute.cs). The class is still left out of the build (see the csproj).
+// MasterControlQoute.Designer: the designer's field declarations, one per control that InitializeComponent
+// (MasterControlQoute.InitializeComponent.cs) creates, typed as it creates it (tsbtnPriceBook and
+// tsmiGlobalInstallationCharges are declared in MasterControlQoute.cs). The class is still left out of the build (see
+// the csproj).
 namespace WeltaRia
 {
     public partial class MasterControlQoute

@@ -1,7 +1,7 @@
-// MasterControlQoute.Initialize: the part of the line items control that is missing from the first commit and that the
-// other pieces and MasterControl call: its constructor, the fields no piece declares, Initialize (MasterControl hands it
-// the quote, application object, verification helper, programming points and the quote-open progress dialog; it keeps
-// them in the fields the pieces read), and the few members MasterControl and the pieces call. Written from those callers.
+// MasterControlQoute.Initialize: the part of the line items control that the other pieces and MasterControl call: its
+// constructor, the fields no piece declares, Initialize (MasterControl hands it the quote, application object,
+// verification helper, programming points and the quote-open progress dialog; it keeps them in the fields the pieces
+// read), and the few members MasterControl and the pieces call.
 using System;
 using System.Collections;
 using System.Collections.Generic;

@@ -45,7 +45,7 @@ namespace WeltaRia
         public delegate void OnUpdateServiceOrderHandler();
         public delegate void OnAddCashDepositHandler(ref bool isValid);
 
-        // The events MasterControl subscribes to (their declarations are missing from the first commit; the pieces raise them).
+        // The events MasterControl subscribes to (the pieces raise them).
         public event OnLineItemAddedHandler LineItemAdded;
         public event OnLineItemAddedValueAddHandler LineItemAddedValueAdd;
         public event OnLineItemDeletedHandler LineItemDeleted;

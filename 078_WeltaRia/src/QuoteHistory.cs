@@ -1,8 +1,7 @@
-// QuoteHistory: missing from the first commit; written from its caller (MasterControl's history tab: made with the
-// application object, then DisplayQuote(quote)) and the control beside it that it hosts, QuoteHistoryLineControl (the
-// three-pane history view: lines, their history entries, an entry's details), which nothing else hosts. The names the
-// entries refer to by ID come through a QuoteHistoryLookupCache on the server data access: the database's for
-// manufacturers, the remote one for the others.
+// QuoteHistory, used by MasterControl's history tab (made with the application object, then DisplayQuote(quote)); it
+// hosts the control beside it, QuoteHistoryLineControl (the three-pane history view: lines, their history entries, an
+// entry's details), which nothing else hosts. The names the entries refer to by ID come through a
+// QuoteHistoryLookupCache on the server data access: the database's for manufacturers, the remote one for the others.
 using System.Windows.Forms;
 using WeltaRia.CenterpointQuoteControls;
 using ZALDETIA.ApplicationObject;

@@ -1,7 +1,7 @@
-// QuoteHistoryDetailControl: missing from the first commit; written from its caller (QuoteHistoryDetailHeaderControl puts one
-// on the tab of each detail header of a history entry): the entry's changed fields, one row each with the old and the new
-// value. Values that are IDs (client, shipping method and zone, two-step company) show the names the lookup cache finds,
-// dates show in local time, and details marked Ignore are not shown.
+// QuoteHistoryDetailControl (QuoteHistoryDetailHeaderControl puts one on the tab of each detail header of a history entry):
+// the entry's changed fields, one row each with the old and the new value. Values that are IDs (client, shipping method and
+// zone, two-step company) show the names the lookup cache finds, dates show in local time, and details marked Ignore are not
+// shown.
 using System;
 using System.Globalization;
 using System.Windows.Forms;

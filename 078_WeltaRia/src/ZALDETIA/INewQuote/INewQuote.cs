@@ -1,6 +1,6 @@
-// INewQuote, OnOpenQuote: missing from the first commit; written from their callers (FormNewQuote hosts the new-quote
-// control the configuration names and sets it up through this; DefaultNewQuote, DefaultNewQuoteNoLoading and
-// NewQuoteContactDriven implement it; 009's Form1 reads chkDeletedCanceled).
+// INewQuote, OnOpenQuote (FormNewQuote hosts the new-quote control the configuration names and sets it up through
+// this; DefaultNewQuote, DefaultNewQuoteNoLoading and NewQuoteContactDriven implement it; 009's Form1 reads
+// chkDeletedCanceled).
 using System;
 using System.Collections;
 using System.Drawing;
