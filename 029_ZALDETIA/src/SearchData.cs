@@ -1,4 +1,4 @@
-// SearchData: missing from the first commit; a criterion a caller hands the quote search before it opens
+// SearchData: a criterion a caller hands the quote search before it opens
 // (FormQuoteSearch.AddSearchData, QuoteSearch.Initialize).
 using ZALDETIA.AdvancedSearch;
 

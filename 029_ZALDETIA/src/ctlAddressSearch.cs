@@ -1,6 +1,6 @@
-// ctlAddressSearch: missing from the first commit; the quote search's sold-to address criteria (QuoteSearch shows it
-// when the configuration's EnableSoldToSearch names address kinds): the kind of address and its parts, handed to the
-// search as the QSSA/QSBA/QSJIA fields that BaseAdvancedSearch searches on the server.
+// ctlAddressSearch: the quote search's sold-to address criteria (QuoteSearch shows it when the configuration's
+// EnableSoldToSearch names address kinds): the kind of address and its parts, handed to the search as the
+// QSSA/QSBA/QSJIA fields that BaseAdvancedSearch searches on the server.
 using System.Collections.Generic;
 using System.Windows.Forms;
 using WeltaRia;

@@ -1,7 +1,7 @@
-// DefaultShippingControl: missing from the first commit; written from its caller (frmPreferences' "Default Shipping"
-// tab, shown when the user belongs to one client and the main window passes that client's shipping addresses, the
-// ClientsShipAddresses table of GetClientShipping). The user picks the address new quotes start with; Save keeps it in
-// the user's preferences (ApplicationPrefs.DefaultShippingAddress, which the quote header reads), Guid.Empty for none.
+// DefaultShippingControl, the "Default Shipping" tab of frmPreferences (shown when the user belongs to one client and
+// the main window passes that client's shipping addresses, the ClientsShipAddresses table of GetClientShipping). The
+// user picks the address new quotes start with; Save keeps it in the user's preferences
+// (ApplicationPrefs.DefaultShippingAddress, which the quote header reads), Guid.Empty for none.
 using System;
 using System.Data;
 using System.Windows.Forms;

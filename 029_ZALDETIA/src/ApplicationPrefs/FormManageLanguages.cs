@@ -1,8 +1,8 @@
-// FormManageLanguages: missing from the first commit; written from its caller (GeneralControl's "Manage languages"
-// button). It shows the languages the server offers and the ones installed on this machine (the local Localizations
-// table); the user moves languages between the two lists. OK stores the installed list (LocalDataAccess.
-// UpdateInstalledLanguages) and leaves it in the list the caller passed, which the caller then shows in its language
-// dropdown. The invariant culture (the "Default" entry) stays installed and is not listed.
+// FormManageLanguages, opened by GeneralControl's "Manage languages" button. It shows the languages the server
+// offers and the ones installed on this machine (the local Localizations table); the user moves languages between
+// the two lists. OK stores the installed list (LocalDataAccess.UpdateInstalledLanguages) and leaves it in the list
+// the caller passed, which the caller then shows in its language dropdown. The invariant culture (the "Default"
+// entry) stays installed and is not listed.
 using System;
 using System.Collections.Generic;
 using System.Drawing;

@@ -1,10 +1,10 @@
-// NotesHelper: missing from the first commit; written from its callers (029 ucLineItemNotes, the touch screen line
-// item notes; 132's assessment views read with it too). A line's notes (clsLineItem.LINotes) are XML in the form the
-// quote's notes have and the invoice creator, history and notes windows read: a root "notes" holding note1 to note6
-// (note n is NoteTypes n-1), each with its text and, under NoteStructureVersion.PlainTextWithLastUpdated, the
-// attributes lastmodifieddatetime and lastmodifiedusername. The root's "notestructure" attribute records the
-// structure the notes were written in, and "assessmentcolumns" the assessment grid columns whose notes button wrote
-// them (ColumnID, Header, SpecialColumnType).
+// NotesHelper (used by 029 ucLineItemNotes, the touch screen line item notes; 132's assessment views read with it
+// too). A line's notes (clsLineItem.LINotes) are XML in the form the quote's notes have and the invoice creator,
+// history and notes windows read: a root "notes" holding note1 to note6 (note n is NoteTypes n-1), each with its
+// text and, under NoteStructureVersion.PlainTextWithLastUpdated, the attributes lastmodifieddatetime and
+// lastmodifiedusername. The root's "notestructure" attribute records the structure the notes were written in, and
+// "assessmentcolumns" the assessment grid columns whose notes button wrote them (ColumnID, Header,
+// SpecialColumnType).
 using System;
 using System.Collections.Generic;
 using System.Xml;

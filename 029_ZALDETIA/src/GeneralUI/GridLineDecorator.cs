@@ -1,7 +1,7 @@
-// GridLineDecorator: missing from the first commit; written from its use in ctlInstallationChargesControl.xaml, where
-// it wraps the charges ListView. It draws the grid's lines over the list: a line at the right edge of each GridView
-// column (widths from GridViewColumnHelper.GetColumnWidth, as the fixed-width columns report them) and one under each
-// visible row, so the list reads as a grid. The lines sit in the list's adorner layer (over its opaque background).
+// GridLineDecorator, used in ctlInstallationChargesControl.xaml, where it wraps the charges ListView. It draws the
+// grid's lines over the list: a line at the right edge of each GridView column (widths from
+// GridViewColumnHelper.GetColumnWidth, as the fixed-width columns report them) and one under each visible row, so the
+// list reads as a grid. The lines sit in the list's adorner layer (over its opaque background).
 using System;
 using System.Windows;
 using System.Windows.Controls;

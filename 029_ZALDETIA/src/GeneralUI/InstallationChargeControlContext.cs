@@ -1,5 +1,5 @@
-// InstallationChargeControlContext: missing from the first commit; written from ctlInstallationChargesControl, which
-// sets itself up for one of these (Initialize, SetControlContext, UpdateToolStripButtons).
+// InstallationChargeControlContext, used by ctlInstallationChargesControl, which sets itself up for one of these
+// (Initialize, SetControlContext, UpdateToolStripButtons).
 namespace ZALDETIA.GeneralUI
 {
     public enum InstallationChargeControlContext

@@ -1,9 +1,8 @@
-// FormMessageOfTheDay: missing from the first commit; written from its caller (FormMsgOfTheDayEditor's Preview button).
-// Initialize gathers the messages of the day an application shows: those linked to that application (by name, as
-// ApplicationTypes names it) or to none, less the ones whose IDs the caller passes as already acknowledged; it says
-// whether there is one to show. The window shows them one under another, newest first, each in the message control
-// (DorroTo.MessageOfTheDayControl.Message). A preview reads them from the server (as the editor does), else from the
-// local database.
+// FormMessageOfTheDay, used by FormMsgOfTheDayEditor's Preview button. Initialize gathers the messages of the day an
+// application shows: those linked to that application (by name, as ApplicationTypes names it) or to none, less the ones
+// whose IDs the caller passes as already acknowledged; it says whether there is one to show. The window shows them one
+// under another, newest first, each in the message control (DorroTo.MessageOfTheDayControl.Message). A preview reads
+// them from the server (as the editor does), else from the local database.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
