@@ -1,8 +1,8 @@
-// The inventory manager's queries of BaseDataAccess: missing from the first commit; written from their callers (199's
-// item search, label printing and internal requisitions, 006's part search). The tables and columns are the ones those
-// callers' own SQL and 155's maintenance queries name (ItemMasters, ItemLocations, ItemGroups, ItemTypes, Branches,
-// Containers/ContainersToItems, SubLocations/SubLocationsToItems, Vendors, VendorPartLocations, Quotes, LineItems,
-// InternalRequisitionParts, InventoryTransactions); every value goes in as a parameter.
+// The inventory manager's queries of BaseDataAccess (used by 199's item search, label printing and internal
+// requisitions, 006's part search). The tables and columns are the ones those callers' own SQL and 155's maintenance
+// queries name (ItemMasters, ItemLocations, ItemGroups, ItemTypes, Branches, Containers/ContainersToItems,
+// SubLocations/SubLocationsToItems, Vendors, VendorPartLocations, Quotes, LineItems, InternalRequisitionParts,
+// InventoryTransactions); every value goes in as a parameter.
 using System;
 using System.Collections;
 using System.Collections.Generic;

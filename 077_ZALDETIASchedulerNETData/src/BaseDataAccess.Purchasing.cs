@@ -1,7 +1,6 @@
-// The purchase order queries of BaseDataAccess: missing from the first commit; written from their callers (199's
-// purchase order window and its editor, the special part search). Tables and columns as the checkout's purchasing SQL
-// names them (PurchaseOrders, PurchasedPartsGroups, PurchasedParts, PartSequences, PartInstructions, Vendors,
-// VendorPartLocations); every value goes in as a parameter.
+// The purchase order queries of BaseDataAccess (used by 199's purchase order window and its editor, the special part
+// search). Tables and columns as the checkout's purchasing SQL names them (PurchaseOrders, PurchasedPartsGroups,
+// PurchasedParts, PartSequences, PartInstructions, Vendors, VendorPartLocations); every value goes in as a parameter.
 using System;
 using System.Collections.Generic;
 using System.Data;

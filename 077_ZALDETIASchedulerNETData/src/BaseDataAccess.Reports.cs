@@ -1,6 +1,6 @@
-// BaseDataAccess's look-up of stored sub-reports: missing from the first commit; written from its caller (175's
-// ReportingShared, which loads the sub-reports a scheduler report names). The caller hands in the name condition
-// (" Name = 'A' OR Name = 'B'", its quotes doubled); the table and columns are those of GetReports.
+// BaseDataAccess's look-up of stored sub-reports (used by 175's ReportingShared, which loads the sub-reports a
+// scheduler report names). The caller hands in the name condition (" Name = 'A' OR Name = 'B'", its quotes
+// doubled); the table and columns are those of GetReports.
 using System;
 using System.Collections;
 using System.Data.SqlClient;

@@ -1,10 +1,9 @@
-// The schedule screens' queries of BaseDataAccess: missing from the first commit; written from their callers (135's
-// main control, its tabs and dialogs, the completion and start date changes, the batch tab and the release to WIP), on the
-// tables and columns the scheduler's tracking SQL (109) names: WorkOrders (PlanShipDate, DateCompleted),
-// AssembliesToMasterSchedules (StartDate), AssemblyInstances; the batch tab's on Batch and AssemblyToMasterSchedule (as
-// 201's machine SQL names them), the release queue the screens add to, the schedules related as children
-// (RelatedMasterSchedules), and the stored views and schedule settings named below. Virtual: a host (or a test) can
-// answer them from its own data.
+// The schedule screens' queries of BaseDataAccess (used by 135's main control, its tabs and dialogs, the completion and
+// start date changes, the batch tab and the release to WIP), on the tables and columns the scheduler's tracking SQL (109)
+// names: WorkOrders (PlanShipDate, DateCompleted), AssembliesToMasterSchedules (StartDate), AssemblyInstances; the batch
+// tab's on Batch and AssemblyToMasterSchedule (as 201's machine SQL names them), the release queue the screens add to, the
+// schedules related as children (RelatedMasterSchedules), and the stored views and schedule settings named below. Virtual:
+// a host (or a test) can answer them from its own data.
 using System;
 using System.Collections.Generic;
 using System.Data;
@@ -1300,8 +1299,8 @@ namespace ZALDETIA.SchedulerNET
         }
     }
 
-    // The schedule screens' lists (missing from the first commit; written from their callers, 135's main control and its
-    // release of related schedules, and the queries above that fill or read them).
+    // The schedule screens' lists (used by 135's main control and its release of related schedules, and by the queries
+    // above that fill or read them).
 
     /// <summary>The parent schedules (the schedules' tree).</summary>
     public class ParentMasterScheduleList : List<ParentMasterSchedule>

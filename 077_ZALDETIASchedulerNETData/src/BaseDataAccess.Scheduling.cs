@@ -1,8 +1,8 @@
-// The scheduler's own queries of BaseDataAccess: missing from the first commit; written from their callers (183's
-// binning module, 201's Kval machine integration, 218's work order screens). The tables and columns are the ones the
-// scheduler parts' own SQL names (AssemblySequence, AssemblySequence_History, AssemblyToMasterSchedule,
-// AssemblyToWorkcenter, Batch, Machines, WorkOrders), with a stored procedure for the inventory; every value goes in as
-// a parameter. They are virtual: a host (or a test) can answer them from its own data.
+// The scheduler's own queries of BaseDataAccess (used by 183's binning module, 201's Kval machine integration, 218's
+// work order screens). The tables and columns are the ones the scheduler parts' own SQL names (AssemblySequence,
+// AssemblySequence_History, AssemblyToMasterSchedule, AssemblyToWorkcenter, Batch, Machines, WorkOrders), with a stored
+// procedure for the inventory; every value goes in as a parameter. They are virtual: a host (or a test) can answer them
+// from its own data.
 using System;
 using System.Collections;
 using System.Data;

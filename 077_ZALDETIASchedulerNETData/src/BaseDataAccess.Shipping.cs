@@ -1,7 +1,6 @@
-// The shipping screens' queries of BaseDataAccess: missing from the first commit; written from their callers (104's
-// back order reason form, its remove-work-orders and shipment-complete forms, the trailer lists and packaging types, the
-// shipment details and its work order selection, the packing slips), on the tables and
-// columns they read (a truck's columns are its properties).
+// The shipping screens' queries of BaseDataAccess (used by 104's back order reason form, its remove-work-orders and
+// shipment-complete forms, the trailer lists and packaging types, the shipment details and its work order selection, the
+// packing slips), on the tables and columns they read (a truck's columns are its properties).
 // Virtual: a host (or a test) can answer them from its own data.
 using System.Collections;
 using System.Data;

@@ -1,10 +1,10 @@
-// The work order manager's queries of BaseDataAccess: missing from the first commit; written from their caller (189's
-// WorkOrderManager: splitting a line item's work order into unit records, and the status, date, ship method and
-// inventory changes made from the scheduler). The scheduler's WorkOrders table holds one row a work order (a split
-// line item's unit records among them, each with its index); SplitWorkOrders keeps the unit records a line item was
-// ever split into, so a split can be made again; ProductionRuns/ProductionRunItems hold the released runs. The
-// line items (BOM XML, send to manufacturing, product code) are the quoting client's database's, the item masters
-// (manufactured type: 1 make to order) the FENMERO database's. Every value goes in as a parameter.
+// The work order manager's queries of BaseDataAccess (used by 189's WorkOrderManager: splitting a line item's work
+// order into unit records, and the status, date, ship method and inventory changes made from the scheduler). The
+// scheduler's WorkOrders table holds one row a work order (a split line item's unit records among them, each with its
+// index); SplitWorkOrders keeps the unit records a line item was ever split into, so a split can be made again;
+// ProductionRuns/ProductionRunItems hold the released runs. The line items (BOM XML, send to manufacturing, product
+// code) are the quoting client's database's, the item masters (manufactured type: 1 make to order) the FENMERO
+// database's. Every value goes in as a parameter.
 // Virtual: a host (or a test) can answer them from its own data.
 using System;
 using System.Collections;

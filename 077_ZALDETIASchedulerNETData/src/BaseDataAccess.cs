@@ -1,7 +1,7 @@
-// BaseDataAccess: missing from the first commit; written from its callers (the scheduler, purchasing and inventory
-// screens of 009, 104, 122, 135, 199 and others). The scheduler's data access: set up once with the scheduler's
-// configuration and the signed-in user (009's InitializeCalnoVioBusinessObjects), it opens the connections the
-// configuration names and answers the user's scheduler rights. The queries each screen runs are added with their callers.
+// BaseDataAccess (used by the scheduler, purchasing and inventory screens of 009, 104, 122, 135, 199 and others). The
+// scheduler's data access: set up once with the scheduler's configuration and the signed-in user (009's
+// InitializeCalnoVioBusinessObjects), it opens the connections the configuration names and answers the user's scheduler
+// rights. The queries each screen runs are added with their callers.
 using System.Data.SqlClient;
 using ZALDETIA.User;
 

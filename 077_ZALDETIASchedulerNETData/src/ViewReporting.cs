@@ -1,7 +1,7 @@
-// ViewReporting, ViewReportingLogic and OnViewReportingLogicGetPathFile: missing from the first commit; written from their
-// callers (135's schedule screens and release to WIP, 104's shipping screens). A scheduler report runs on an XML data
-// file: the caller writes it (the GetPathFile event, or the data source paths it adds), or ViewReporting writes a view's
-// items; the report runs through 240's report wrapper and is printed or shown.
+// ViewReporting, ViewReportingLogic and OnViewReportingLogicGetPathFile (used by 135's schedule screens and release to
+// WIP, 104's shipping screens). A scheduler report runs on an XML data file: the caller writes it (the GetPathFile event,
+// or the data source paths it adds), or ViewReporting writes a view's items; the report runs through 240's report wrapper
+// and is printed or shown.
 using System;
 using System.Collections;
 using System.IO;

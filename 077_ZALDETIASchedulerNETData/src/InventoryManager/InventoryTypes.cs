@@ -1,6 +1,6 @@
-// The inventory manager's data objects: missing from the first commit; written from their callers (199's item search,
-// label printing and internal requisitions, 122's part converter) and the ItemMasters/ItemLocations/ItemGroups/
-// VendorPartLocations/Branches columns those callers and 155's maintenance queries name. BaseDataAccess fills them.
+// The inventory manager's data objects, used by 199's item search, label printing and internal requisitions and 122's
+// part converter. Their fields are the ItemMasters/ItemLocations/ItemGroups/VendorPartLocations/Branches columns
+// those callers and 155's maintenance queries name. BaseDataAccess fills them.
 using System;
 using System.Collections.Generic;
 using ZALDETIA.SchedulerNET;
