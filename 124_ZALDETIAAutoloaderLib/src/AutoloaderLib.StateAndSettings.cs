@@ -17,9 +17,9 @@ using ZALDETIA.WebDav;
 namespace ZALDETIA.AutoloaderLib
 {
     /// <summary>
-    /// The state of the library that the other pieces of the class use and the first commit does not hold:
-    /// its constructor, the settings read from the configuration file, the local database it works on,
-    /// the file names it works with, and the Windows calls it makes.
+    /// The state of the library that the other pieces of the class use: its constructor, the settings read
+    /// from the configuration file, the local database it works on, the file names it works with, and the
+    /// Windows calls it makes.
     /// </summary>
     public partial class AutoloaderLib
     {

@@ -3,7 +3,7 @@ using System.IO;
 
 namespace ZALDETIA.AutoloaderLib
 {
-    /// <summary>What the local and the server manifests both record of a file (missing from the first commit).</summary>
+    /// <summary>What the local and the server manifests both record of a file.</summary>
     public static class AutoloaderManifestGeneratorShared
     {
         /// <summary>The file version of an executable or library, empty when it has none.</summary>

@@ -1,5 +1,5 @@
-// Stand-in for the binary patch engine of the new patch format (missing from the first commit; its format is not
-// to be had): it applies no patch and says so, and the caller then takes the whole file.
+// Stand-in for the binary patch engine of the new patch format (its format is not to be had): it applies no
+// patch and says so, and the caller then takes the whole file.
 namespace ZALDETIA.AutoloaderLib
 {
     public class BinaryPatchResult

@@ -1,8 +1,7 @@
 namespace WeltaRia
 {
     /// <summary>
-    /// A process that the library runs over the local database after its schema updates, such as PostProcess
-    /// (missing from the first commit; written from PostProcess and its caller).
+    /// A process that the library runs over the local database after its schema updates, such as PostProcess.
     /// </summary>
     public interface IAutoloaderProcess
     {

@@ -5,8 +5,8 @@ using System.Xml;
 namespace ZALDETIA.AutoloaderLib
 {
     /// <summary>
-    /// One culture of the Localizations table, as the server lists them (missing from the first commit;
-    /// written from its caller, which copies each entry into the local database).
+    /// One culture of the Localizations table, as the server lists them; its caller copies each entry
+    /// into the local database.
     /// </summary>
     public class Localization
     {

@@ -1,6 +1,6 @@
-// The rest of the web reference that the proxy class uses and the first commit does not hold: the wire types (the
-// server's ReturnCodes, as WeltaRia.WebCommon declares them), the session header, and the delegates and
-// event-args classes of its asynchronous calls, and the calls that the data access makes.
+// The rest of the web reference that the proxy class uses: the wire types (the server's ReturnCodes, as
+// WeltaRia.WebCommon declares them), the session header, and the delegates and event-args classes of its
+// asynchronous calls, and the calls that the data access makes.
 namespace ZALDETIA.AutoloaderLib.sAutoloader {
     using System;
 
