@@ -1,6 +1,5 @@
-// AutoCompleteComboBox: missing from the first commit; written from its callers (199's item search: class and planner
-// lists). A combo box that completes what is typed with the first item starting with it; with LimitToList set, text
-// that starts no item is not kept.
+// AutoCompleteComboBox, used by 199's item search (class and planner lists). A combo box that completes what is typed
+// with the first item starting with it; with LimitToList set, text that starts no item is not kept.
 using System;
 using System.Windows.Forms;
 

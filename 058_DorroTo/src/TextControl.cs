@@ -1,5 +1,5 @@
-// TextControl: missing from the first commit; written from its caller (009 Form1, the main window's plain title bar):
-// a banner that draws DisplayText in its ForeColor, centred vertically, on its BackColor.
+// TextControl, used by 009 Form1 (the main window's plain title bar): a banner that draws DisplayText in its
+// ForeColor, centred vertically, on its BackColor.
 using System.Drawing;
 using System.Windows.Forms;
 

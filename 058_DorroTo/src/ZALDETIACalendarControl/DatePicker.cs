@@ -1,6 +1,6 @@
-// DatePicker: missing from the first commit; written from its callers (123's ship date screens): a date field
-// whose Value is DateTime.MinValue when no date is set, with a Today and a None button and the dates its
-// ExcludedDays refuse (refused outright when LockExcludedDays is set).
+// DatePicker, used by 123's ship date screens: a date field whose Value is DateTime.MinValue when no date is
+// set, with a Today and a None button and the dates its ExcludedDays refuse (refused outright when
+// LockExcludedDays is set).
 using System;
 using System.Windows.Forms;
 

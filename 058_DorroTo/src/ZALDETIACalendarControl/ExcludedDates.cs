@@ -1,5 +1,5 @@
-// ExcludedDates: missing from the first commit; written from its callers (273's AfterSetShipDateRestrictions
-// parameters and the screens' date pickers: a date picker's date limits).
+// ExcludedDates: a date picker's date limits (used by 273's AfterSetShipDateRestrictions parameters and the
+// screens' date pickers).
 using System;
 using System.Collections.Generic;
 
