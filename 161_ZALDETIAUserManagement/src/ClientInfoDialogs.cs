@@ -1,6 +1,6 @@
-// FormEditText and FormNameValueContainer: missing from the first commit; written from their callers (ClientInfo here
-// and 214's formNewClient): a dialog editing a client's comment or terms text, and one editing the XML fragment of a
-// client's configurator name values or product tree tags (as 105's UserSecurityParser keeps it, one element).
+// FormEditText and FormNameValueContainer, used by ClientInfo here and 214's formNewClient: a dialog editing a
+// client's comment or terms text, and one editing the XML fragment of a client's configurator name values or product
+// tree tags (as 105's UserSecurityParser keeps it, one element).
 using System;
 using System.Drawing;
 using System.Windows.Forms;

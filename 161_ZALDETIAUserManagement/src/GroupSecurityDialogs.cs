@@ -1,6 +1,6 @@
-// FormAddSecuritySettings, FormChangeSettings, FormCopyGroupInfo, frmUserInfo: missing from the first commit; written from their
-// callers, FormManageGroupSecurity and FormUsersInGroupDetailed (adds/edits a security setting, sets the value of the selected settings, picks the
-// group a new group copies; edits a group's user).
+// FormAddSecuritySettings, FormChangeSettings, FormCopyGroupInfo, frmUserInfo, used by FormManageGroupSecurity and
+// FormUsersInGroupDetailed (adds/edits a security setting, sets the value of the selected settings, picks the group a new group
+// copies; edits a group's user).
 using System;
 using System.Drawing;
 using System.Windows.Forms;
