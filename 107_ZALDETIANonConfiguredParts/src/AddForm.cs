@@ -1,6 +1,6 @@
-// AddForm: missing from the first commit; written from its callers (NonConfiguredParts.NewLineItemMaster and
-// UpdateLineItem): the dialog in which the user picks a non-configured part by its item number from the catalogue,
-// and gives its length where the part takes one. OK hands the part on as NCItem.
+// AddForm, used by NonConfiguredParts.NewLineItemMaster and UpdateLineItem: the dialog in which the user picks a
+// non-configured part by its item number from the catalogue, and gives its length where the part takes one. OK
+// hands the part on as NCItem.
 using System;
 using System.Collections;
 using System.Windows.Forms;

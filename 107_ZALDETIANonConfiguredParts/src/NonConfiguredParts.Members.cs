@@ -1,5 +1,5 @@
-// The IConfigurator members that this part's NonConfiguredParts, older than 176's interface, lacks (missing from the
-// first commit): the window configurator's calls, which the other line configurators (021, 138) don't implement either.
+// The IConfigurator members that this part's NonConfiguredParts, older than 176's interface, lacks: the window
+// configurator's calls, which the other line configurators (021, 138) don't implement either.
 using System;
 using WeltaRia;
 

@@ -1,5 +1,5 @@
-// NonConfiguredPartsAssemblyResolver: missing from the first commit. The configurator call (092) creates "<class name>AssemblyResolver"
-// from the configurator's assembly in the configurator's own domain before the configurator itself: the window and door
+// NonConfiguredPartsAssemblyResolver: the configurator call (092) creates "<class name>AssemblyResolver" from the
+// configurator's assembly in the configurator's own domain before the configurator itself: the window and door
 // configurator's resolver (059), as the sun room configurator's is.
 using System.Collections.Generic;
 
