@@ -1,4 +1,4 @@
-// CommonData: missing from the first commit; written from its caller (MullControlB's mull panel).
+// CommonData, used by MullControlB's mull panel.
 namespace WeltaRia.UI
 {
 	/// <summary>Texts the configurator's panels share.</summary>

@@ -1,7 +1,7 @@
-// FormSideBySideNumberWide: missing from the first commit; written from its callers, FormSideBySideWindowSets (the custom
-// mulling grid) and 193's room configurator grid: before a window set takes the cells chosen for it, its layout questions
-// are asked here. The grid's cells give the unit its size in units, so the number wide question is not shown; in the room
-// configurator several cells take either one unit across them or a unit in each.
+// FormSideBySideNumberWide, used by FormSideBySideWindowSets (the custom mulling grid) and 193's room configurator grid:
+// before a window set takes the cells chosen for it, its layout questions are asked here. The grid's cells give the unit
+// its size in units, so the number wide question is not shown; in the room configurator several cells take either one
+// unit across them or a unit in each.
 using System;
 using System.Drawing;
 using System.Windows.Forms;
