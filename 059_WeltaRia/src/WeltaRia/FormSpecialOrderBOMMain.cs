@@ -1,5 +1,5 @@
-// FormSpecialOrderBOMMain: missing from the first commit; written from its caller (ModifyBom): the special order line's
-// bill of materials editor, the multi-level BOM dialog under the special order line's ID.
+// FormSpecialOrderBOMMain, used by ModifyBom: the special order line's bill of materials editor, the multi-level BOM
+// dialog under the special order line's ID.
 using System;
 
 namespace WeltaRia

@@ -1,6 +1,5 @@
 // The window and door configurator's own state, constructor and the IConfigurator, IConfiguratorNoDomain and A/B test
-// members that no piece of the class holds (missing from the first commit): written from the pieces' own uses of its
-// fields and from the interfaces (176, 005), in the way the other configurators (021, 138) hold theirs.
+// members (the interfaces of 176 and 005), held in the way the other configurators (021, 138) hold theirs.
 using System;
 using System.Collections;
 using System.Collections.Generic;
