@@ -1,5 +1,5 @@
-// The stock unit configurator's user settings (missing from the first commit; written from the forms that read and
-// write them): whether the stock unit searches use the full text search, kept per user.
+// The stock unit configurator's user settings, which its forms read and write: whether the stock unit searches use
+// the full text search, kept per user.
 namespace ZALDETIA.StockUnitConfigurator.Properties
 {
     internal sealed class Settings : global::System.Configuration.ApplicationSettingsBase

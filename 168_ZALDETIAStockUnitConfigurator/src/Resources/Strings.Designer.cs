@@ -1,5 +1,5 @@
-// The stock unit configurator's strings (missing from the first commit; written from the forms that read them, the
-// values worded from their names), in the manifest resource ZALDETIA.StockUnitConfigurator.Resources.Strings.
+// The stock unit configurator's strings, which its forms read, in the manifest resource
+// ZALDETIA.StockUnitConfigurator.Resources.Strings.
 namespace ZALDETIA.StockUnitConfigurator.Resources {
     internal class Strings {
 
