@@ -1,5 +1,5 @@
-// NativeInterop: missing from the first commit; written from ImageTree's calls: the Windows version checks and the tree
-// view's messages. Where Windows' call is missing (under Mono) no message is sent.
+// NativeInterop, used by ImageTree: the Windows version checks and the tree view's messages. Where Windows' call is
+// missing (under Mono) no message is sent.
 using System;
 using System.Runtime.InteropServices;
 

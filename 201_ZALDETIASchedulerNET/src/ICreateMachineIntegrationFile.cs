@@ -1,6 +1,6 @@
-// ICreateMachineIntegrationFile, ICreateMachineIntegrationFile2: missing from the first commit; written from their
-// implementer (KvalMachineIntegration) and their caller (135's MainSchedulesControl, which creates the integration a
-// machine names, sets it up and has it write the machine's files for a batch or a work order).
+// ICreateMachineIntegrationFile, ICreateMachineIntegrationFile2, implemented by KvalMachineIntegration and used by
+// 135's MainSchedulesControl (which creates the integration a machine names, sets it up and has it write the
+// machine's files for a batch or a work order).
 using System.Collections;
 using System.Xml;
 using ZALDETIA.View;

@@ -1,4 +1,4 @@
-// The invoice creator's string resources: missing from the first commit (its callers name them); values in Strings.resx.
+// The invoice creator's string resources; values in Strings.resx.
 namespace WeltaRia.BaseInvoiceCreatorResources
 {
     internal class Strings

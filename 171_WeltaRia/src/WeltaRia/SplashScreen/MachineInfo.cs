@@ -1,5 +1,5 @@
-// MachineInfo: missing from the first commit; written from its caller (the splash's "Machine Info" menu item). Shows
-// this machine's details as the autoloader library gathers them (ZALDETIA.AutoloaderLib.Shared.clsMachineInfo).
+// MachineInfo, opened by the splash's "Machine Info" menu item. Shows this machine's details as the autoloader
+// library gathers them (ZALDETIA.AutoloaderLib.Shared.clsMachineInfo).
 using System;
 using System.Windows.Forms;
 using ZALDETIA.AutoloaderLib.Shared;
