@@ -257,7 +257,9 @@ namespace ZALDETIA.CommonLibrary
                         quoteDiscountTotals.Add(lineItem.LineItemID, quoteDiscountItemLevelTotal);
                     }
 
-                    // install charge quote discounts are rebuilt on every calculation
+                    // install charge quote discounts are rebuilt on every calculation; with no discounts they stay
+                    // cleared (since they are cloned in the repository) so smart quote doesn't see them (doesn't
+                    // pay attention to the filters)
                     foreach (Quotation.Charge installCharge in lineItem.InstallationCharges)
                     {
                         installCharge.CustomerExtendedPriceQuoteDiscount = 0;
@@ -476,17 +478,6 @@ namespace ZALDETIA.CommonLibrary
 
                         if (EnablePriceTotalsTrace)
                             WritePriceTrace("End - Processing Quote Discount: " + quoteDiscount.Name, PriceTraceIndent.UnIndent);
-                    }
-
-                    // clear the install charge quote discount values (since they are cloned in the repository)
-                    // so smart quote doesn't see them (doesn't pay attention to the filters)
-                    if (Quote.QuoteDiscounts == null || Quote.QuoteDiscounts.Count == 0)
-                    {
-                        foreach (Quotation.Charge installCharge in lineItem.InstallationCharges)
-                        {
-                            installCharge.CustomerExtendedPriceQuoteDiscount = 0;
-                            installCharge.DealerExtendedPriceQuoteDiscount = 0;
-                        }
                     }
 
                     if (EnablePriceTotalsTrace)
