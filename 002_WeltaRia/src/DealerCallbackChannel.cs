@@ -20,7 +20,7 @@ namespace WeltaRia
 		{
 			// Open the TCP channel can configure the service protocol
 			BinaryServerFormatterSinkProvider serverProv = new BinaryServerFormatterSinkProvider();
-			serverProv.TypeFilterLevel = TypeFilterLevel.Full;
+			serverProv.TypeFilterLevel = TypeFilterLevel.Low;
 			BinaryClientFormatterSinkProvider clientProv = new BinaryClientFormatterSinkProvider();
 			IDictionary props = new Hashtable();
 			props["port"] = 0; // use any port
