@@ -72,7 +72,7 @@ namespace WeltaRia
             m_QuoteClosedEvent = null;
             // When the vendor is not reachable, no version or event shim is set up, so
             // VersionIsSupported stays false and every operation fails.
-            if (m_oDataAccess != null && m_oDataAccess.IsAlive())
+            if (IsAlive)
             {
                 m_sServerVersion = m_oDataAccess.GetVersion();
                 try
@@ -750,7 +750,19 @@ namespace WeltaRia
             // Cleared after the dialog returns so the serialized input is not kept between saves.
             t_QuoteInputData = null;
 
-            bReturn = CheckErrorMessages();
+            // A save that failed or never reported back is returned to the dirty list so it can be
+            // saved again.
+            if (!t_bReturnCode || m_oOutputData == null)
+            {
+                lock (DataLock)
+                {
+                    m_lBackgroundQuotes.Remove(input.VendorQuote.QuoteID);
+                    if (!m_lDirtyQuotes.Contains(input.VendorQuote.QuoteID))
+                        m_lDirtyQuotes.Add(input.VendorQuote.QuoteID);
+                }
+            }
+
+            bReturn = CheckErrorMessages() & t_bReturnCode;
 
             // Output is copied only when RunFunction succeeded and the vendor reported no
             // exception. Otherwise LastServerUpdate stays DateTime.MinValue.
