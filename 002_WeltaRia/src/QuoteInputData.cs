@@ -465,7 +465,7 @@ namespace WeltaRia
                 this.PricingGlobalChanges.LoadSerialization(currentNode);
             }
 
-            currentNode = node.SelectSingleNode("KeepCustomPricingOnlyForLIM");
+            currentNode = node.SelectSingleNode("KeepCustomPriceOnlyForLIM") ?? node.SelectSingleNode("KeepCustomPricingOnlyForLIM");
             if (currentNode != null)
                 this.KeepCustomPricingOnlyForLIM = Convert.ToBoolean(currentNode.InnerText);
 
