@@ -94,9 +94,9 @@ namespace WeltaRia
 		{
 
 			// The clone gets a cloned container, so its box values, area and perimeter are
-			// recomputed from the copied primes rather than copied; the name, part fields and
-			// friendly ID are not carried over.
-			Backer oBacker = new Backer((PrimeContainer) m_oPC.GetClone(), m_oRD);
+			// recomputed from the copied primes rather than copied; the name, part fields, friendly
+			// ID and window shape are carried over.
+			Backer oBacker = new Backer((PrimeContainer) m_oPC.GetClone(), m_oRD) { Name = m_sName, FriendlyID = m_iFriendlyID, PartName = m_sPartName, PartNumber = m_sPartNumber, Description = m_sDescription, Type = m_sType, Thickness = m_sThickness, WindowShape = m_eWindowShape };
 			// The constructor's fresh truncation is replaced by a clone of this one so width,
 			// reference point and pieces match.
 			oBacker.Truncation = (Truncation) ((BackerTruncation) m_oT.GetClone());

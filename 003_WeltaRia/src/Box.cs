@@ -139,10 +139,9 @@ namespace WeltaRia
 		public override object GetClone()
 		{
 			// The clone takes a fresh Box built from a cloned PrimeContainer, so size, area,
-			// perimeter, limitation and truncation are recomputed from geometry; part name,
-			// number, description, width, friendly ID and material are not carried over, and only
-			// SG is copied across.
-			return new Box(m_oPC.GetClone(), m_oRD) { SG = this.SG };
+			// perimeter, limitation and truncation are recomputed from geometry; friendly ID, part
+			// name, number, description, width, heartline, material and SG are copied across.
+			return new Box(m_oPC.GetClone(), m_oRD) { SG = this.SG, FriendlyID = this.FriendlyID, PartName = this.PartName, PartNumber = this.PartNumber, Description = this.Description, Material = this.Material, WidthInch = this.WidthInch, HeartlineInch = this.HeartlineInch, Width = this.Width };
 		}
 		/// <summary>
 		/// get XML
