@@ -119,6 +119,18 @@ namespace WeltaRia
             // and cabinet primes are cloned separately.
             Caming loRet = new Caming(m_oPC.GetClone(), m_oRD);
             loRet.NeedNoChannel = m_bNeedNoChannel;
+            loRet.m_iFriendlyID = m_iFriendlyID;
+            loRet.m_sPartName = m_sPartName;
+            loRet.m_sPartNumber = m_sPartNumber;
+            loRet.m_sDescription = m_sDescription;
+            loRet.m_sMaterial = m_sMaterial;
+            loRet.m_sWidth = m_sWidth;
+            loRet.m_sHeartline = m_sHeartline;
+            // The truncation built from the cloned primes takes this one's width, extension and
+            // removal settings.
+            loRet.Width = m_fWidth;
+            loRet.m_oT.Extend = m_oT.Extend;
+            loRet.m_oT.Remove = m_oT.Remove;
             if (m_oOriginalCabinetPrimes != null)
                 loRet.OriginalCabinetPrimes = m_oOriginalCabinetPrimes.GetClone();
             if (m_oOuterCaming != null)
