@@ -2269,6 +2269,8 @@ namespace WeltaRia
                     {
                         twoOnSamebar = false;
                         oneTouchSeg = false;
+                        tempRad = null;
+                        tempLine = null;
                         if (fSeg.SegmentType == SegmentTypes.Radius)
                         {
                             tempRad = (RadiusSegment)fSeg;
@@ -2380,13 +2382,13 @@ namespace WeltaRia
                     dbDist3 = (float)(Math.Sqrt(Math.Pow(int1.X - int4.X, 2) + Math.Pow(int1.Y - int4.Y, 2)));
 
                     // The point nearest int1 closes the first span, and the other two make the
-                    // second. When distances tie, both pairs stay null and null is added.
-                    if (dbDist1 < dbDist2 && dbDist1 < dbDist3)
+                    // second. On a tie the earlier pairing is taken.
+                    if (dbDist1 <= dbDist2 && dbDist1 <= dbDist3)
                     {
                         pair1 = new IntersectPair(int1.X, int1.Y, int2.X, int2.Y, oStart.X, oStart.Y, barSegs);
                         pair2 = new IntersectPair(int3.X, int3.Y, int4.X, int4.Y, oStart.X, oStart.Y, barSegs);
                     }
-                    else if (dbDist2 < dbDist1 && dbDist2 < dbDist3)
+                    else if (dbDist2 < dbDist1 && dbDist2 <= dbDist3)
                     {
                         pair1 = new IntersectPair(int1.X, int1.Y, int3.X, int3.Y, oStart.X, oStart.Y, barSegs);
                         pair2 = new IntersectPair(int2.X, int2.Y, int4.X, int4.Y, oStart.X, oStart.Y, barSegs);
