@@ -1137,20 +1137,23 @@ namespace WeltaRia
 						UpdateStartStopDate(ref tempDate, ws.ActiveProductGroup.StopOrderDate, ws.FilterType, false);
 					}
 
-					// Unlike the other five date properties, layout questions here are not
-					// filtered by CommonLogicValue or Visible, so hidden layout questions can also
+					// As in the other five date properties, layout questions here are
+					// filtered by CommonLogicValue or Visible, so hidden layout questions do not
 					// shorten the stop order date.
 					foreach (Question item in ws.LayoutQuestions)						
 					{
-						if(item.ActiveProductGroup != null)
+						if(item.CommonLogicValue == CommonLogicValues.Normal || item.Visible == true)
 						{
-							UpdateStartStopDate(ref tempDate, item.ActiveProductGroup.StopOrderDate, 
-								item.FilterType, false);
-						}
-						if(item.CurrentAnswer != null && item.CurrentAnswer.ActiveProductGroup != null)
-						{
-							UpdateStartStopDate(ref tempDate, item.CurrentAnswer.ActiveProductGroup.StopOrderDate, 
-								item.CurrentAnswer.FilterType, false);
+							if(item.ActiveProductGroup != null)
+							{
+								UpdateStartStopDate(ref tempDate, item.ActiveProductGroup.StopOrderDate, 
+									item.FilterType, false);
+							}
+							if(item.CurrentAnswer != null && item.CurrentAnswer.ActiveProductGroup != null)
+							{
+								UpdateStartStopDate(ref tempDate, item.CurrentAnswer.ActiveProductGroup.StopOrderDate, 
+									item.CurrentAnswer.FilterType, false);
+							}
 						}
 					}		
 					foreach (Dimension item in ws.Dimensions)						
