@@ -379,9 +379,8 @@ namespace WeltaRia
             Truncation areaest = new Truncation(oSG.RD);
             areaest.Tag = "GenerateGlass";
             areaest.PC = new PrimeContainer();
-            // Reads OuterCaming without a null check, even though the block above allows
-            // OuterCaming to be null.
-            areaest.PC.Limits = originalcaming.OuterCaming.PC.Limits;
+            // Limits come from the outer caming when there is one, otherwise from the caming.
+            areaest.PC.Limits = (originalcaming.OuterCaming != null) ? originalcaming.OuterCaming.PC.Limits : originalcaming.PC.Limits;
 
             foreach (LayerContainer lc in originalcaming.PC.oLayers)
                 areaest.PC.AddLayer(lc);
@@ -442,7 +441,7 @@ namespace WeltaRia
             double lowest = 0;
             bool Reverse = false;
             // This is the same filter and round-shrinking as in GenerateGlass, but it tests
-            // against the limits of the outer caming.
+            // against the limits set on areaest.
             for (int u = 0; u < layer.oPrimes.Count; u++)
             {
                 Reverse = false;
