@@ -49,7 +49,7 @@ namespace WeltaRia
             // An unnamed container takes its name from its first layer's name, cut before the
             // first "_". With no "_", the last character is dropped, for example "Glass" becomes
             // "Glas". The name is also written back to the container.
-            if (primeContainer.sName.Length <= 0)
+            if (primeContainer.sName.Length <= 0 && primeContainer.oLayers.Count > 0)
             {
                 int i = ((LayerContainer)primeContainer.oLayers[0]).sLayerName.IndexOf("_");
                 if (i < 0)
