@@ -493,6 +493,14 @@ namespace WeltaRia
 						m_oLC = oCont;
 						m_oLimits = oCont.Limits;
 						m_alPrimes = oCont.oPrimes;
+						// The glasses that have at least one arc prime are marked as has radius.
+						m_bHasRadius = false;
+						for (int i = 0; i < m_alPrimes.Count; i++)
+							if (m_alPrimes[i].GetType().ToString().EndsWith("DrawArc"))
+							{
+								m_bHasRadius = true;
+								break;
+							}
 						break;
 					}
 				}
