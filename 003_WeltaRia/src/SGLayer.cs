@@ -47,13 +47,13 @@ namespace WeltaRia
 
             this.m_sName = primeContainer.sName;
             // An unnamed container takes its name from its first layer's name, cut before the
-            // first "_". With no "_", the last character is dropped, for example "Glass" becomes
-            // "Glas". The name is also written back to the container.
+            // first "_", or the whole layer name when it has no "_". The name is also written back
+            // to the container.
             if (primeContainer.sName.Length <= 0 && primeContainer.oLayers.Count > 0)
             {
                 int i = ((LayerContainer)primeContainer.oLayers[0]).sLayerName.IndexOf("_");
                 if (i < 0)
-                    i = ((LayerContainer)primeContainer.oLayers[0]).sLayerName.Length - 1;
+                    i = ((LayerContainer)primeContainer.oLayers[0]).sLayerName.Length;
                 this.m_sName = ((LayerContainer)primeContainer.oLayers[0]).sLayerName.Substring(0, i);
                 primeContainer.sName = this.m_sName;
             }

@@ -500,11 +500,10 @@ namespace WeltaRia
           LayerContainer oTempLC   = (LayerContainer) oTempPC.oLayers[0];
           if (reGlassPiece.IsMatch(oTempPC.sName) || reGlassPiece.IsMatch(oTempLC.sLayerName))
           {
-            // With no "_", Length - 1 drops the last character. "Glass01" becomes "Glass0", so
-            // names differing only in that character merge together.
+            // With no "_", the whole layer name is used as the key.
             int iUnSpacerIndex = oTempLC.sLayerName.IndexOf("_");
             if (iUnSpacerIndex < 0)
-              iUnSpacerIndex = oTempLC.sLayerName.Length - 1;
+              iUnSpacerIndex = oTempLC.sLayerName.Length;
             // Glass_01_Single => Glass_01
             string sObjectName = oTempLC.sLayerName.Substring( 0, iUnSpacerIndex);
             if (htMergeMap.ContainsKey(sObjectName))
