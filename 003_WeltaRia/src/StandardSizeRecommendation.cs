@@ -96,9 +96,9 @@ namespace WeltaRia
             StandardSizeRecommendation thisSizeRecommendation = obj as StandardSizeRecommendation;
             if (thisSizeRecommendation != null)
             {
-                equals = true;
-                // Only this instance's windows are enumerated. Windows that appear only in obj are
-                // not looked at.
+                equals = this.m_windowDimsToSet.Count == thisSizeRecommendation.WindowDimensionsToSet.Count;
+                // Only this instance's windows are enumerated. The window counts must match, so obj
+                // cannot hold windows that are missing here.
                 foreach (Guid windowID in this.m_windowDimsToSet.Keys)
                 {
                     if (thisSizeRecommendation.WindowDimensionsToSet.ContainsKey(windowID))
