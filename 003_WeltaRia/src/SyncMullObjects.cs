@@ -109,7 +109,7 @@ namespace WeltaRia
                 // Mixed mulls prefer a visible answer with the same backend name and fall back to
                 // the source's numeric value.
                 case MullQuestionTypes.MultiChoiceAndFree:
-                    MullAnswer oMullAnswer = TargetMull.Answers.FindByMullTypeBackendName(TargetMull.MullType, SourceMull.CurrentAnswer.BackendName);
+                    MullAnswer oMullAnswer = (SourceMull.CurrentAnswer != null) ? TargetMull.Answers.FindByMullTypeBackendName(TargetMull.MullType, SourceMull.CurrentAnswer.BackendName) : null;
                     if ((oMullAnswer != null) && oMullAnswer.Visible)
                     {
                         HelperObject.TrackMullValueChange(oMullAnswer, MirrorY, true, AnsweredBy.Code);
