@@ -341,6 +341,13 @@ namespace WeltaRia
                             }
                         }
                     }
+
+                    // A run still open at the end of the row is added before the next row starts.
+                    if (lastrowintop == true)
+                    {
+                        this.AddHMull(hmull);
+                        lastrowintop = false;
+                    }
                 }
             }
         }
