@@ -617,6 +617,7 @@ namespace WeltaRia
             {
                 foreach (XmlNode qsn in xn.ChildNodes)
                 {
+                    gid = Guid.Empty;
                     xAttrNode = qsn.SelectSingleNode("id");
                     if (xAttrNode != null)
                         gid = new Guid(GetAttrValue(xAttrNode, 0));
