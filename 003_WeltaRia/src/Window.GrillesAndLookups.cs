@@ -98,13 +98,21 @@ namespace WeltaRia
 				//set questions
 				if (found && window.Grillepattern != null)
 				{
+					// Saved answers are loaded before the glass questions are merged, so the
+					// clones a glass receives carry them.
+					if (gqnode != null)
+						LoadQuestions(gqnode , window.Grillepattern.Questions, window.Grillepattern, window.LibraryObject , alErrors, CheckPKUpdate, oPrefs, format);
+
 					//Apply Missing Questions, OrderBulk will send missing questions we want those to be added
 					foreach (Glass gl in window.glass){	
-						// A glass with no questions receives the pattern's Questions collection
-						// itself, not clones. Glass that already has questions only gains clones
+						// A glass with no questions receives clones of all the pattern's
+						// questions. Glass that already has questions only gains clones
 						// of the ones it is missing.
 						if( gl.Questions.Count == 0)
-							gl.Questions = window.Grillepattern.Questions;
+						{
+							foreach (Question gpq in window.Grillepattern.Questions)
+								gl.Questions.Add(gpq.Clone());
+						}
 						else
 						{
 							// Questions are matched by BackendName, so answers already on the
@@ -130,11 +138,6 @@ namespace WeltaRia
 					// the pattern stay as they are.
 					if (gpointnodes != null && gpointnodes.ChildNodes .Count > 0)
 						window.Grillepattern.SelectedConnectionPoints.LoadSerialization(gpointnodes.OuterXml);
-
-					// Saved answers are loaded after the glass questions are merged. Glass that
-					// was handed the pattern's own collection therefore sees these answers too.
-					if (gqnode != null)
-						LoadQuestions(gqnode , window.Grillepattern.Questions, window.Grillepattern, window.LibraryObject , alErrors, CheckPKUpdate, oPrefs, format);
 				}
 			}
 
