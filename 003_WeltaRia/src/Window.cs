@@ -800,8 +800,7 @@ namespace WeltaRia
             }
 
             // m_CurrentTemplates is switched before the BeforeWindowTransform hook runs. If the
-            // hook returns false, the method exits with the new templates already recorded even
-            // though nothing else was changed.
+            // hook returns false, the previous templates are restored before the method exits.
             WindowTemplateCombo OldTemplates = m_CurrentTemplates;
             m_CurrentTemplates = templates;
 
@@ -822,6 +821,7 @@ namespace WeltaRia
             if ((!Loading) && (LibraryObject != null) && (LibraryObject.BeforeWindowTransform(this, ref templates, OldTemplates) == false))
             {
                 //don't do the reset on the count of false
+                m_CurrentTemplates = OldTemplates;
                 return;
             }
 
@@ -845,7 +845,10 @@ namespace WeltaRia
 
                 dimensions.RemoveAllExcept(NewWindow.Dimensions);
                 questionGroups.RemoveAllExcept(NewWindow.QuestionGroups, true); //StopAtGroup = True
-                systemsettings.RemoveAllExcept(NewWindow.SystemSettings);
+                if ((systemsettings != null))
+                {
+                    systemsettings.RemoveAllExcept(NewWindow.SystemSettings);
+                }
                 glAllGrilleApps.RemoveAllExcept(NewWindow.AllGrilleApps);
                 glAllGrillePatterns.RemoveAllExcept(NewWindow.AllGrillePatterns);
                 // Answers that no longer match an available choice after pruning are cleared here.
