@@ -1043,7 +1043,7 @@ namespace WeltaRia
                     double RightStartX = Math.Round(twindow.StartX, 4);
                     double RightEndX = Math.Round(twindow.StartX + twindow.Width, 4);
 
-                    if ((LeftStartX <= RightStartX && RightEndX >= LeftEndX) || (RightStartX <= LeftStartX && RightEndX <= LeftEndX && LeftStartX < RightEndX))
+                    if ((RightStartX <= LeftStartX && RightEndX >= LeftEndX) || (RightStartX <= LeftStartX && RightEndX <= LeftEndX && LeftStartX < RightEndX))
 			        {
                         TopWindow = twindow;
 				        break;
