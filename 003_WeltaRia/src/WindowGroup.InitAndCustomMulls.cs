@@ -614,14 +614,14 @@ namespace WeltaRia
                     this.GetNextWindowSet(oWS).LeftMulls.Add(oMull);
 
                     MullList alRemoves = new MullList();
-                    // Any horizontal mull that starts at the same X and begins inside this mull's
+                    // Any vertical mull that starts at the same X and begins inside this mull's
                     // vertical span is merged. The new mull's height is stretched to that mull's
                     // bottom, and the old mull is queued for removal.
                     foreach (Mull oExistingMull in this.mulls)
                     {
                         if (oExistingMull != oMull &&
                             !alRemoves.Contains(oExistingMull) &&
-                            oExistingMull.MullOrientation == MullOrientations.Horizontal &&
+                            oExistingMull.MullOrientation == MullOrientations.Vertical &&
                             oExistingMull.StartX == oMull.StartX &&
                             oExistingMull.StartY >= oMull.StartY &&
                             oExistingMull.StartY < oMull.StartY + oMull.Height)
