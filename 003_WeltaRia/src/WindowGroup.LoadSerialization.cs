@@ -251,9 +251,9 @@ namespace WeltaRia
 					{
 						w.TopMull = m;
 						m.BottomWindows.Add(w);
-						// Both loops add the current set (aws) to the mull's window set lists, not
-						// the previous set.
-						m.BottomWindowSets.Add(aws);
+						// The top list gets the current set (aws) and the bottom list gets the
+						// previous set.
+						m.BottomWindowSets.Add(windowSets[iWindowsetCounter - 1]);
 					}
 
 					mulls.Add(m);
