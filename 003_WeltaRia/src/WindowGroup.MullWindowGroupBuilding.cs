@@ -513,7 +513,7 @@ namespace WeltaRia
                         mg.Windows.Add(w);
                         // On this path only m itself is added to the existing group, not the
                         // window's other mulls.
-                        mg.Mulls.Add(m);
+                        AddMulls(mg, m, false, LookAtWrapUnitSeparately, w);
                      }
                      found = true;
                      break;
@@ -639,9 +639,16 @@ namespace WeltaRia
       public sealed override bool IsLastWindow(AWindow w, AWindowset aw)
       {
          bool result = false;
-         // A window is last when its grid positions include their own highest column. The window
-         // set argument is not consulted.
-         if (w.GridPositions.HasColumn(w.GridPositions.GetMaxColumn()))
+         // A window is last when its grid positions include the highest column of any window in
+         // the window set.
+         var maxColumn = w.GridPositions.GetMaxColumn();
+         foreach (AWindow wTemp in aw.Windows)
+         {
+            var column = wTemp.GridPositions.GetMaxColumn();
+            if (column > maxColumn)
+               maxColumn = column;
+         }
+         if (w.GridPositions.HasColumn(maxColumn))
          {
             result = true;
          }
