@@ -337,8 +337,8 @@ namespace WeltaRia
                                             }
                                         }
 
-                                        // When no group fits, the window is added to no group in
-                                        // this branch.
+                                        // When no group fits, the window starts a new group,
+                                        // since its left mull splits it from the group being built.
                                         if (foundwindowgroup != null)
                                         {
                                             foundwindowgroup.Windows.Add(win);
@@ -351,6 +351,21 @@ namespace WeltaRia
                                                 if (!foundwindowgroup.Mulls.Contains(m))
                                                     foundwindowgroup.Mulls.Add(m);
                                             }
+                                        }
+                                        else
+                                        {
+                                            mullwindowgrp = (AMullWindowGroup)this.odataaccess.GetMullWindowGroup(win.WrapID, win.WID, ws.WSID);
+                                            mullwindowgrp.LineNumber = linenum;
+                                            mullwindowgrp.CommonDLL.RotationAngle = this.RotationAngle;
+                                            linenum++;
+                                            this.mullwindowgroup.Add(mullwindowgrp);
+                                            mullwindowgrp.Windows.Add(win);
+                                            mullwindowgrp.WrappingDLL.WindowSets.Add(ws);
+                                            mullwindowgrp.CommonDLL.WindowSets.Add(ws);
+                                            mullwindowgrp.StartX = win.StartX;
+                                            mullwindowgrp.StartY = win.StartY;
+                                            mullwindowgrp.EndX = win.StartX + win.Width;
+                                            mullwindowgrp.EndY = win.StartY + win.Height;
                                         }
                                     }
                                     else
