@@ -67,6 +67,7 @@ namespace WeltaRia
                     }
 
                     foundMull.Value = Value;
+                    foundMull.Width = Value;
                     foundMull.CurrentAnswer = null;
                     foundMull.AnsweredBy = AnsweredBy.None;
                     foundMull.MullValueAnsweredBy = AnsweredBy.None;
@@ -259,7 +260,7 @@ namespace WeltaRia
             Mull foundMull = null;
             Answer foundAnswer = null;
             // These values carry the source joint's outcome over to the mirrored joint. The value
-            // -1 is only replaced when a Custom or out-of-range branch runs.
+            // -1 stays only when no joint matches MullID.
             float foundAnswerValue = -1;
             bool bHasAnswer = false;
             bool bCustom = false;
@@ -346,8 +347,10 @@ namespace WeltaRia
                             }
                     }
                     // The custom flag is read after the switch, so a Custom joint passes on
-                    // IsCustom = true.
+                    // IsCustom = true. A joint left without an answer passes on its value.
                     bCustom = oMull.IsCustom;
+                    if (!bHasAnswer)
+                        foundAnswerValue = oMull.Value;
                     // EOF 3017
 
                     if (libraryobject != null)
@@ -379,8 +382,7 @@ namespace WeltaRia
 
 
                     // Without an answer, the mirrored joint takes the source's value as its width
-                    // too. Where the source kept an in-range free value, foundAnswerValue is still
-                    // -1.
+                    // too.
                     if (bHasAnswer == false)
                     {
                         foundMull.CurrentAnswer = null;
@@ -664,9 +666,12 @@ namespace WeltaRia
         {
             PKSerializationParams SerParams = new PKSerializationParams();
             SerParams.ForHashCode = forHashCode;
-            // This reads the app config directly, so a null config throws here. The boneyard and
+            // Without an app config, the matching flag keeps its default. The boneyard and
             // matching arguments are not passed into the parameters.
-            SerParams.ResolveADPStockUnitMatching = m_oParadigmPlusAppConfig.ResolveADPStockUnitMatching;
+            if (m_oParadigmPlusAppConfig != null)
+            {
+                SerParams.ResolveADPStockUnitMatching = m_oParadigmPlusAppConfig.ResolveADPStockUnitMatching;
+            }
             return GetSerialization(SerParams);
         }
 
