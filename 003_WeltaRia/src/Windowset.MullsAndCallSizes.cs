@@ -116,14 +116,6 @@ namespace WeltaRia
 
                         window.TopMulls.Add(mull);
 
-                    }
-
-                    else if (mull.TopWindows.Contains(window))
-
-                    {
-
-                        window.BottomMulls.Add(mull);
-
                         // If the window wide mull is on the top but the window is not in row 0 then the mull must be a horizontal mull
 
                         if (!window.GridPositions.InRowZero())
@@ -135,6 +127,14 @@ namespace WeltaRia
                             this.mulls.AddUnique(mull);
 
                         }
+
+                    }
+
+                    else if (mull.TopWindows.Contains(window))
+
+                    {
+
+                        window.BottomMulls.Add(mull);
 
                     }
 
@@ -471,13 +471,16 @@ namespace WeltaRia
 
                     {
 
-                        // Every match is assigned, so the last, largest matching answer wins. If
+                        // The first, smallest matching answer wins. If
                         // no candidate carries that backend name, the smallest candidate is kept.
                         if (retval == null || ans.BackendName.Equals(BackendName))
 
                         {
 
                             retval = ans;
+
+                            if (ans.BackendName.Equals(BackendName))
+                                break;
 
                         }
 
