@@ -111,7 +111,7 @@ namespace WeltaRia
       copyGrilleApp.MinDistance = this.MinDistance;
       copyGrilleApp.Questions = (QuestionList)questions.Clone();
       copyGrilleApp.TDL = this.TDL;
-      copyGrilleApp.Visible = this.Visible;
+      copyGrilleApp.Visible = this.bVisible;
       copyGrilleApp.EmailMessages = this.EmailMessages;
       copyGrilleApp.DefaultVisible = this.DefaultVisible;
       copyGrilleApp.ActiveProductGroup = this.ActiveProductGroup;

@@ -170,7 +170,7 @@ namespace WeltaRia
 			f.grilleEngine = this.grilleengine;
 			f.ID = ID;
 			f.Questions = (QuestionList)questions.Clone();
-			f.Visible = Visible;
+			f.Visible = bVisible;
 			f.EmailMessages = EmailMessages;
 			f.HelpDescription = HelpDescription;
 			f.HelpImage = HelpImage;
