@@ -628,6 +628,7 @@ namespace WeltaRia
 
             //Save the Current Step
             Step currentStepSave = currentStep;
+            currentStep = null;
 
             // find the glass
             foreach (Step step in Steps)
@@ -640,10 +641,11 @@ namespace WeltaRia
                 }
             }
 
-            // This early return skips the restore below. If no step matched, currentStep is left
-            // as it was. If the matched step has no glass, that step stays as the current step.
+            // This early return restores the saved current step before leaving, when no step
+            // matched or the matched step has no glass.
             if (currentStep == null || currentStep.glass == null)
             {
+                currentStep = currentStepSave;
                 return points;
             }
 
