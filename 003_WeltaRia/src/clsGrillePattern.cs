@@ -992,10 +992,10 @@ namespace WeltaRia
 								(System.Math.Abs(curFinalGB.GrilleBarSegments.GetMaxY - childGrillebar.GrilleBarSegments.GetMaxY) < .002) )
 							{
 								// The decrement keeps finalIdx on the next element after a
-								// removal. The inner foreach keeps running with the lowered index
-								// and does not re-read the list, so several matches on the same
-								// piece can remove neighbouring entries as well.
+								// removal. The inner foreach stops once the piece is removed,
+								// so each piece is removed at most once.
 								finalTruncatedGrillebars.RemoveAt(finalIdx--);
+								break;
 							}
 						}
 					}
