@@ -207,6 +207,10 @@ namespace ZALDETIA.CommonLibrary
             // Dynamically sets wheter or not to show the checkbox
             EditingCalendar.ShowCheckBox = (this.DataGridView.Columns[this.ColumnIndex] as CalendarColumn).ShowCheckbox;
 
+            // The picker is reused between cells, so its limits are opened up before the value is set.
+            this.EditingCalendar.MinDate = DateTimePicker.MinimumDateTime;
+            this.EditingCalendar.MaxDate = DateTimePicker.MaximumDateTime;
+
             // For a null value neither Value nor Checked is set here, so the picker keeps whatever
             // state it already holds.
             if (this.Value != null)
@@ -227,6 +231,13 @@ namespace ZALDETIA.CommonLibrary
             // Replaces the minimum date with the current date.
             if (this.EditingCalendar.Value == SQLHelper.GetMinSmallDateTime())
                 this.EditingCalendar.Value = System.DateTime.Now;
+
+            // Applies the column's limits; unset limits leave the picker's own range.
+            CalendarColumn calColumn = this.DataGridView.Columns[this.ColumnIndex] as CalendarColumn;
+            if (calColumn.MinDate > DateTimePicker.MinimumDateTime)
+                this.EditingCalendar.MinDate = calColumn.MinDate;
+            if (calColumn.MaxDate > DateTimePicker.MinimumDateTime && calColumn.MaxDate < DateTimePicker.MaximumDateTime)
+                this.EditingCalendar.MaxDate = calColumn.MaxDate;
         }
 
         public bool ShowCheckbox
