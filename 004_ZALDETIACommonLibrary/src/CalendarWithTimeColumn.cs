@@ -125,12 +125,18 @@ namespace ZALDETIA.CommonLibrary
                     if (this.Value is DateTime)
                     {
                         this.EditingCalendar.Value = (DateTime)this.Value;
+                        this.EditingCalendar.Checked = true;
                     }
                     else if (this.Value is string && ((string)this.Value).Length > 0)
                     {
                         this.EditingCalendar.Value = System.DateTime.Parse((string)this.Value);
+                        this.EditingCalendar.Checked = true;
                     }
-                    this.EditingCalendar.Checked = true;
+                    else
+                    {
+                        this.EditingCalendar.Value = System.DateTime.Now;
+                        this.EditingCalendar.Checked = false;
+                    }
                 }
 
                 // Replaces the minimum date with the current date.
