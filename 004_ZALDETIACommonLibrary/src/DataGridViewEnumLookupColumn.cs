@@ -46,7 +46,7 @@ namespace ZALDETIA.CommonLibrary
                 // A numeric value becomes the name of the member with that value, for example 2
                 // becomes the member whose value is 2. Non-numeric text passes through unchanged,
                 // and a number with no member yields null.
-                string sValue = base.GetValue(rowIndex).ToString();
+                string sValue = Convert.ToString(base.GetValue(rowIndex));
                 int iValue = 0;
 
                 if (int.TryParse(sValue.ToString(), out iValue))
