@@ -377,8 +377,13 @@ namespace ZALDETIA.CommonLibrary
         public static int InsertRow(DataGridView grid)
         {
             // The row goes below the current cell. For example, with the current cell in row 3 the
-            // row is inserted at 4. With no current cell it is appended at RowCount.
+            // row is inserted at 4. With no current cell it is appended at the end, always ahead
+            // of the new-row placeholder.
             int InsertRowIndex = grid.CurrentCell != null ? grid.CurrentCell.RowIndex + 1 : grid.RowCount;
+            if (grid.NewRowIndex >= 0 && InsertRowIndex > grid.NewRowIndex)
+            {
+                InsertRowIndex = grid.NewRowIndex;
+            }
             return InsertRows(grid, InsertRowIndex, 1);
         }
 
