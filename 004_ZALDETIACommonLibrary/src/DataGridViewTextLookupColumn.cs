@@ -83,9 +83,12 @@ namespace ZALDETIA.CommonLibrary {
                 if (item != null && item != DBNull.Value)
                 {
                     // The filter is built from the raw value, for example "portfolio_id = 42".
-                    // This suits numeric keys.
+                    // Text keys are quoted, with embedded quotes doubled.
+                    string sKey = item.ToString();
+                    if (m_dtValues.Columns[m_sKeyColumn].DataType == typeof(string))
+                        sKey = "'" + sKey.Replace("'", "''") + "'";
                     DataRow[] rows = 
-                        m_dtValues.Select(m_sKeyColumn + " = " + item.ToString());
+                        m_dtValues.Select(m_sKeyColumn + " = " + sKey);
 
                     // When no row matches, the raw code is shown unchanged.
                     if (rows.Length > 0)
