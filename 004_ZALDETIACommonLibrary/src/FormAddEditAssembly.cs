@@ -261,7 +261,7 @@ namespace ZALDETIA.CommonLibrary
 
             m_alSelectedWCs.Clear();
 
-            if (ds.Tables[0].Rows.Count > 0)
+            if (ds != null && ds.Tables.Count > 0 && ds.Tables[0].Rows.Count > 0)
             {
                 foreach (DataRow row in ds.Tables[0].Rows)
                 {
