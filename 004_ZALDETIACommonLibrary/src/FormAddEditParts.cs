@@ -327,10 +327,11 @@ namespace ZALDETIA.CommonLibrary
                 valid = false;
             }
 
-            // Empty and "." are tested first so Convert.ToSingle never sees them. Zero is rejected
+            // Empty and "." are tested first so the parse never sees them. Zero is rejected
             // just like a blank value.
+            float parsedValue;
             if (this.txtValue.Text.Trim() == "" || this.txtValue.Text.Trim() == "."
-                || Convert.ToSingle(this.txtValue.Text) == 0)
+                || !float.TryParse(this.txtValue.Text.Trim(), out parsedValue) || parsedValue == 0)
             {
                 this.errorProvider1.SetError(this.txtValue, "Value must be filled with number");
                 valid = false;
