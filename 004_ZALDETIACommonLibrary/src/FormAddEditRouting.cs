@@ -240,7 +240,7 @@ namespace ZALDETIA.CommonLibrary
 
             if (this.isContinue)
             {
-                if (unAvailableWorkstation != "")
+                if (ToIdList(unAvailableWorkstation) != "")
                 {
                     // The exclusion list goes through ToIdList, for example "3, 7,x" becomes
                     // "3,7".
