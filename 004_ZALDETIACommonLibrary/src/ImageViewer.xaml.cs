@@ -71,9 +71,6 @@ namespace ZALDETIA.CommonLibrary
 		private void cmdViewImages_Click( object sender,
 			System.Windows.RoutedEventArgs e )
 		{
-			// An empty list makes DoLoadImage treat the run as a fresh load, so the panel is
-			// cleared instead of appended to.
-			m_lLoadedImages.Clear();
 			if( !string.IsNullOrEmpty(
 				txtDirectory.Text ) )
 			{
@@ -84,6 +81,9 @@ namespace ZALDETIA.CommonLibrary
 				if( m_bIsProcessFinished &&
 					!m_oBackgroundWorker.IsBusy )
 				{
+					// An empty list makes DoLoadImage treat the run as a fresh load, so the panel is
+					// cleared instead of appended to.
+					m_lLoadedImages.Clear();
 					// DoWork unpacks index 0 as the folder string and index 1 as the subfolder
 					// flag, so this order must match.
 					m_oBackgroundWorker.RunWorkerAsync(
@@ -136,6 +136,13 @@ namespace ZALDETIA.CommonLibrary
 		{
 			// After every chunk, including "Load more", the view returns to the top.
 			m_bIsProcessFinished = true;
+			if( e.Error != null )
+			{
+				svImagesScroller.ScrollChanged -=
+					svImagesScroller_ScrollChanged;
+				svImagesScroller.ScrollChanged +=
+					svImagesScroller_ScrollChanged;
+			}
 			svImagesScroller.ScrollToTop();
 		}
 
