@@ -1036,10 +1036,11 @@ namespace ZALDETIA.CommonLibrary
                         // This flag makes the next AfterSelect skip GetUnAvailableWorkstation
                         // once. The flag is then cleared there.
                         isDeleted = true;
+                        TreeNode oParentNode = m_SelNode.Parent;
                         m_SelNode.Remove();
                         if (m_SelNode.Text != "Windows")
                         {
-                            treeViewAssemblies.SelectedNode = m_SelNode.Parent;
+                            treeViewAssemblies.SelectedNode = oParentNode;
                         }
 
                         // After a removal the remaining window nodes are relabelled 1..n in tree
@@ -1047,7 +1048,7 @@ namespace ZALDETIA.CommonLibrary
                         // 3" into "Window 2", which matches its new index in WindowAssemblies.
                         iLine = 1;
                         //update nodes names
-                        foreach (TreeNode oRepeatNode in treeViewAssemblies.SelectedNode.Nodes)
+                        foreach (TreeNode oRepeatNode in oParentNode.Nodes)
                         {
                             oRepeatNode.Text = "Window " + iLine.ToString();
                             iLine++;
