@@ -354,7 +354,8 @@ namespace ZALDETIA.CommonLibrary
         {
             using (Graphics g = this.CreateGraphics())
             {
-                wbLink.Document.Body.Style = string.Format("zoom:{0}%", Convert.ToInt32(100 * g.DpiY / 96));
+                if (wbLink.Document != null && wbLink.Document.Body != null)
+                    wbLink.Document.Body.Style = string.Format("zoom:{0}%", Convert.ToInt32(100 * g.DpiY / 96));
             }
         }
 
@@ -498,21 +499,30 @@ namespace ZALDETIA.CommonLibrary
         /// </summary>
         /// <param name="sender"></param>
         /// <param name="e"></param>
-        private void lnkInstallWebViewRuntime_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e)
+        private async void lnkInstallWebViewRuntime_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e)
         {
-            string installerPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), WEBVIEW_RUNTIME_INSTALLER_EXECUTABLE);
-            using (System.Net.WebClient webClient = new System.Net.WebClient())
+            string installerPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData), WEBVIEW_RUNTIME_INSTALLER_EXECUTABLE);
+            try
             {
-                webClient.DownloadFile(WEBVIEW_RUNTIME_INSTALLER_LINK, installerPath);
+                using (System.Net.WebClient webClient = new System.Net.WebClient())
+                {
+                    await webClient.DownloadFileTaskAsync(new Uri(WEBVIEW_RUNTIME_INSTALLER_LINK), installerPath);
+                }
+                var proecess = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo(installerPath, "/install") { UseShellExecute = true, Verb = "runas" });
+                await System.Threading.Tasks.Task.Run(() =>
+                {
+                    do
+                    {
+                    } while (proecess.WaitForExit(1000) == false);
+                });
+                if (proecess.ExitCode == 0)
+                {
+                    ClearLinkSource();
+                    InitializeBrowserControl();
+                }
             }
-            var proecess = System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo(installerPath, "/install") { UseShellExecute = true, Verb = "runas" });
-            do
+            catch // Display nothing on errors
             {
-            } while (proecess.WaitForExit(1000) == false);
-            if (proecess.ExitCode == 0)
-            {
-                ClearLinkSource();
-                InitializeBrowserControl();
             }
             try
             {
