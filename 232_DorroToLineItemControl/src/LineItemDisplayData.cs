@@ -3911,6 +3911,7 @@ namespace DorroTo.LineItemControl
 			// branch returns null before this point. Here the PNG bytes in ms become the
 			// StreamSource, and Dispose later closes that stream through m_oDisplayImage.
 			bmp.Save(ms, System.Drawing.Imaging.ImageFormat.Png);
+			ms.Position = 0;
 			image.StreamSource = ms;
 			image.EndInit();
 			// Freezing makes the image read-only so WPF can share it across threads. Once frozen,

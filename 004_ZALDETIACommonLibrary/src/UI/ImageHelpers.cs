@@ -99,6 +99,7 @@ namespace ZALDETIA.CommonLibrary.UI
             }
 
             image.Save(stream, ImageFormat.Png);
+            stream.Position = 0;
 
             result.StreamSource = stream;
             result.EndInit();
