@@ -91,9 +91,12 @@ namespace ZALDETIA.CommonLibrary
             {
                 // With NoCommandClick, every Click opens the menu instead, including one from the
                 // keyboard or PerformClick.
-                if (m_NoCommandClick)
+                if (m_NoCommandClick && !m_NoDropDown)
                 {
-                    OnDropClick(e);
+                    if (!m_IgnoreNextClick)
+                    {
+                        OnDropClick(e);
+                    }
                 }
                 else if (!m_IgnoreNextClick)
                 {
