@@ -9,8 +9,8 @@ namespace ZALDETIA.CommonLibrary
 {
 	/// <summary>
 	/// Progress dialog driven from a worker thread. Every public call goes through Invoke, so the
-	/// caller waits until the UI thread has applied the change. Closing the dialog aborts the
-	/// thread that called Initialize, if it is still alive.
+	/// caller waits until the UI thread has applied the change. Closing the dialog other than through
+	/// Destroy aborts the thread that called Initialize, if it is still alive.
 	/// </summary>
 	public class ZALDETIAProgressBox : Form, IASIProgressCallback
 	{
@@ -100,6 +100,7 @@ namespace ZALDETIA.CommonLibrary
 
         private void DoDestroy()
         {
+            this.aborting = true;
             this.Close();
         }
 
