@@ -162,6 +162,7 @@ namespace ZALDETIA.CommonLibrary
         public List<string> FileExtensionsThatSpawnNewBrowser { get; set; }
 
         private string _userDataPath = string.Empty;
+        private System.Uri _pendingSource = null;
 
         public WebView2 WebViewControl
         {
@@ -239,7 +240,16 @@ namespace ZALDETIA.CommonLibrary
                     {
                         // A relative or malformed address throws UriFormatException here and is
                         // reported as false.
-                        webView.Source = new System.Uri(address);
+                        System.Uri source = new System.Uri(address);
+                        if (webView.CoreWebView2 == null)
+                        {
+                            // Applied once WebView2 initialization completes.
+                            _pendingSource = source;
+                        }
+                        else
+                        {
+                            webView.Source = source;
+                        }
                     }
                     catch (System.UriFormatException)
                     {
@@ -376,6 +386,12 @@ namespace ZALDETIA.CommonLibrary
                 var webViewEnvironment = await CoreWebView2Environment.CreateAsync(null, _userDataPath);
 
                 await webView.EnsureCoreWebView2Async(webViewEnvironment);
+
+                if (_pendingSource != null)
+                {
+                    webView.Source = _pendingSource;
+                    _pendingSource = null;
+                }
             }
             catch
             {
@@ -425,10 +441,10 @@ namespace ZALDETIA.CommonLibrary
             }
         }
         /// <summary>
-        /// Returns whether the embedded navigation is cancelled. Before the first page loads, a
-        /// true result from BeforeFirstPageLoad is replaced by whether the target was sent to the
-        /// default browser. After the first page loads, OpenNewBrowserWindowForAllNavigation sends
-        /// every navigation out.
+        /// Returns whether the embedded navigation is cancelled. Before the first page loads,
+        /// BeforeFirstPageLoad decides. After it, a target with a listed extension is sent to the
+        /// default browser, and OpenNewBrowserWindowForAllNavigation sends every other navigation
+        /// out.
         /// </summary>
         private bool Navigating(string uri)
         {
@@ -441,12 +457,12 @@ namespace ZALDETIA.CommonLibrary
                 cancel = BeforeFirstPageLoad();
             }
 
-            if (cancel)
+            if (!cancel)
             {
                 cancel = SpawnNewBrowserIfRequired(uri);
             }
 
-            if (_firstPageLoaded && this.OpenNewBrowserWindowForAllNavigation)
+            if (!cancel && _firstPageLoaded && this.OpenNewBrowserWindowForAllNavigation)
             {
                 //force a new browser window
                 OpenInDefaultBrowser(uri);
@@ -613,20 +629,27 @@ namespace ZALDETIA.CommonLibrary
         #region WebView2 Events
         private void lnkInstallWebViewRuntime_LinkClicked(object sender, LinkLabelLinkClickedEventArgs e)
         {
-            // The installer is saved to the machine-wide application data folder and deleted
+            // The installer is saved to the current user's temporary folder and deleted
             // afterwards.
-            string scriptInstallerLocation = Path.Combine(System.Environment.GetFolderPath(System.Environment.SpecialFolder.CommonApplicationData), WEBVIEW_RUNTIME_INSTALLER_EXECUTABLE);
+            string scriptInstallerLocation = Path.Combine(Path.GetTempPath(), WEBVIEW_RUNTIME_INSTALLER_EXECUTABLE);
             Process msEdgeInstallProcess;
 
-            //download the new WebView2 runtime
-            using (var client = new WebClient())
+            try
             {
-                client.DownloadFile(WEBVIEW_RUNTIME_INSTALLER_LINK, scriptInstallerLocation);
-            }
+                //download the new WebView2 runtime
+                using (var client = new WebClient())
+                {
+                    client.DownloadFile(WEBVIEW_RUNTIME_INSTALLER_LINK, scriptInstallerLocation);
+                }
 
-            //perform install
-            //To verify this was the actual code, it was signed with a Microsoft certificate which you can verify on the download page (https://go.microsoft.com/fwlink/p/?LinkId=2124703)
-            msEdgeInstallProcess = Process.Start(new ProcessStartInfo(scriptInstallerLocation, "/install") { UseShellExecute = true, Verb = "runas" });
+                //perform install
+                //To verify this was the actual code, it was signed with a Microsoft certificate which you can verify on the download page (https://go.microsoft.com/fwlink/p/?LinkId=2124703)
+                msEdgeInstallProcess = Process.Start(new ProcessStartInfo(scriptInstallerLocation, "/install") { UseShellExecute = true, Verb = "runas" });
+            }
+            catch (System.Exception)
+            {
+                return;
+            }
 
             // Blocks the UI thread, polling once per second until the installer exits.
             do
