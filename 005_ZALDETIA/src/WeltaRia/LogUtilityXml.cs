@@ -61,6 +61,7 @@ namespace WeltaRia
                         // The live log is moved rather than copied, so logging starts over in a
                         // new file and the old contents become the backup.
                         oFromLog.MoveTo(sBakLog);
+                        File.SetCreationTime(sBakLog, DateTime.Now);
                     }
                 }
                 else
