@@ -76,9 +76,8 @@ namespace WeltaRia
                         defaultPriceBook = priceBooks.Find(x => x.IsDefault);
                         if (defaultPriceBook != null)
                         {
-                            // The default book is checked against today, not against
-                            // effectiveDate.
-                            if (defaultPriceBook.StartDate > DateTime.Today || defaultPriceBook.EndDate < DateTime.Today)
+                            // The default book is checked against the day of effectiveDate.
+                            if (defaultPriceBook.StartDate > effectiveDate.Date || defaultPriceBook.EndDate < effectiveDate.Date)
                             {
                                 //The default pricebook is not in effect
                                 hasDefault = false;
@@ -284,8 +283,8 @@ namespace WeltaRia
                 {
                     if (dr["ChildCodeID"] != System.DBNull.Value)
                     {
-                        // A child code that does not parse or load is skipped without a message,
-                        // so the group total may be short.
+                        // A child code that does not parse or load passes its error on to the
+                        // caller, so the group total is not silently short.
                         try
                         {
                             int nChildCodeID = Int32.Parse(dr["ChildCodeID"].ToString());
@@ -296,6 +295,7 @@ namespace WeltaRia
                         }
                         catch
                         {
+                            throw;
                         }
                     }
                 }
