@@ -104,9 +104,9 @@ namespace WeltaRia{
 			} else{
 				load = cQM.Load(quoteID, out lquote, loadingOptions, ref FileNotFound);
 			}
-			// A null quote counts as an error whatever status came back. The Error branch below
-			// relies on that.
-			if(lquote == null)
+			// A null quote counts as an error unless a lock status came back; the lock branches
+			// below work from quoteID and return no quote.
+			if(lquote == null && load == QuoteManager.LoadQuoteStatus.Success)
 				load = QuoteManager.LoadQuoteStatus.Error;
 			LoadQuoteStatus = load;
 			switch(load){
@@ -162,10 +162,9 @@ namespace WeltaRia{
 					}
 					break;
 				case QuoteManager.LoadQuoteStatus.LockedByAnotherUser:
-					// Lock details are looked up by lquote.QuotationID. This branch needs lquote
-					// to be non-null, and the earlier null check makes sure of that.
-					string UserName = cQM.GetLockedUserName(lquote.QuotationID);
-					DateTime LockTimestamp = cQM.GetLockedTime(lquote.QuotationID);
+					// Lock details are looked up by quoteID.
+					string UserName = cQM.GetLockedUserName(quoteID);
+					DateTime LockTimestamp = cQM.GetLockedTime(quoteID);
 					string LockWarning;
 					if(!string.IsNullOrEmpty(UserName))
 					{
@@ -186,7 +185,7 @@ namespace WeltaRia{
 						LockWarning += Environment.NewLine + string.Format(ApplicationObjectResources.Strings.IfYouUnlockAQuoteThatIsBeingEditedChangesCouldBeLost, m_oAppObject.AppConfig.SystemNameRetailQuoteSingular);
 						LockWarning += Environment.NewLine + string.Format(ApplicationObjectResources.Strings.DoYouWantToUnlockThisQuote, m_oAppObject.AppConfig.SystemNameRetailQuoteSingular);
 						if (ZALDETIABox.Show(LockWarning, ApplicationObjectResources.Strings.Locked, MessageBoxButtons.YesNo) == DialogResult.Yes) {
-							m_oAppObject.RemoteDataAccessSQL.ForceUnlockQuote(lquote.QuotationID, false);
+							m_oAppObject.RemoteDataAccessSQL.ForceUnlockQuote(quoteID, false);
 							// Reloads after the forced unlock. The result of that reload replaces
 							// lquote.
 							lquote = LoadQuoteP(quoteID, loadingOptions, useThread, false);
@@ -246,8 +245,7 @@ namespace WeltaRia{
 				clsQuotation oQuote = new clsQuotation();
 				// gcFileNotFound is passed by ref. LoadQuoteP reads it after the thread ends.
 				gclq = cQM.Load(gcoQuote.QuotationID, out oQuote, gcoLoadingOptions, ref gcFileNotFound);
-				if(oQuote != null)
-					gcoQuote = oQuote;
+				gcoQuote = oQuote;
 			} catch(Exception e){
 				m_oBackgroundException = e;
 				// An exception here also forces Error status, so LoadQuoteP throws the wrapped
@@ -305,6 +303,7 @@ namespace WeltaRia{
 				syncQuoteLastModified &= ((quoteLastModifiedFromServer.Date != quoteLastModified.Date) && (!QuoteWasChangedWhileBeingEdited));
 				rc = true;
 				ZALDETIA.PelneLor.QuoteManager.HandleOutputErrorsAfterSave(quote, m_oAppObject.RemoteDataAccessSQL, suppressUI);
+				bool deleteFailed = false;
 				if (quote.LineItemMasterToDeleteCount() > 0) {
 					foreach (clsLineItemMaster oLIM in (ArrayList)quote.LineItemMasterListToDelete) {
 						// With this setting, deleted groups are sent as AddSmart rows flagged
@@ -316,13 +315,14 @@ namespace WeltaRia{
                             if (rc) {
                                 continue;                                
                             } else {
+                                deleteFailed = true;
                                 break;
                             }		
 						} else {
 							cLIMM.Delete(oLIM.LineItemMasterID, quote.QuotationID);
 						}
 					}
-					if (m_oAppObject.AppConfig.DisplayCopyLinesCheckBox) {
+					if (m_oAppObject.AppConfig.DisplayCopyLinesCheckBox && !deleteFailed) {
 						((ArrayList)quote.LineItemMasterListToDelete).Clear();
 					}
 				}
@@ -365,6 +365,9 @@ namespace WeltaRia{
                             }
                         }
 					}
+				}
+				if (deleteFailed) {
+					rc = false;
 				}
 				if(m_oAppObject.AppConfig.ShowContractAndPendingProjectTreeFolders){
 					cQM.QuoteHasNoManufacturerLines(quote.QuotationID);
