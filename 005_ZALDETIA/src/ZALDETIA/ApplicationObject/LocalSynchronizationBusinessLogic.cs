@@ -3569,7 +3569,7 @@ namespace ZALDETIA.ApplicationObject
             // no-clients exception is not thrown.
             if (vendor != null && vendor.UsesClientDatabase == false)
             {
-                return bErrorCondition;
+                return (!bErrorCondition);
             }
             
             string sMessage = "Loading Clients to sync";
