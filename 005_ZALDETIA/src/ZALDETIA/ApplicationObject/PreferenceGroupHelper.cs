@@ -102,9 +102,8 @@ namespace ZALDETIA.ApplicationObject
 
 		public static PreferenceGroupList LoadGroups(clsApplicationObject AppObj, PreferenceTypes PrefType, System.Guid ClientID, System.Guid ParentClientID, clsUser oUser, List<int> Brands, bool UseProductGroupDates, bool LoadDataForClient)
 		{
-			// Reads from the first configurator before AppObj is null-checked, so a null AppObj
-			// throws here.
-			ConfiguratorStruct oConfigurator = AppObj.LocalDataAccess.GetAllConfigurators(false, true)[0];
+			// Reads from the first configurator; a null AppObj leaves it null.
+			ConfiguratorStruct oConfigurator = AppObj != null ? AppObj.LocalDataAccess.GetAllConfigurators(false, true)[0] : null;
 			string ClientSecurity = null;
 			if (AppObj != null && AppObj.AppConfig.OnlyFilterPreferenceGroupsByUserSecurity == false) {
 				// get the client's security settings
