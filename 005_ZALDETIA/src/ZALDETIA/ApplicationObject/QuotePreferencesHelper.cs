@@ -268,6 +268,7 @@ namespace ZALDETIA.ApplicationObject
 		public static void RemovePricingProfileFromQuotePreferencesXml(clsQuotation quote)
 		{
 			if (quote != null) {
+				quote.PricingProfile = null;
 				// The pricing profile argument is omitted here, so the default null drops the
 				// profile from the regenerated XML.
 				SetQuotePreferencesXml(quote, GetCurrentQuotePreferences(quote));
