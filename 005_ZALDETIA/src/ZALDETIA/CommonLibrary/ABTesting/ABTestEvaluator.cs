@@ -58,10 +58,10 @@ namespace ZALDETIA.CommonLibrary.ABTesting
 		/// <returns></returns>
 		public ABTestEvaluator Clone(IQueryBroker broker)
 		{
-			return new ABTestEvaluator(_codes.Clone(), _definitions, broker)
-			{
-				_testsByAction = _testsByAction
-			};
+			var clone = new ABTestEvaluator(_codes.Clone(), _definitions, broker);
+			if (_testsByAction != null)
+				clone._testsByAction = _testsByAction;
+			return clone;
 		}
 
 		public ABTestCodeCollection GetActiveCodes()
