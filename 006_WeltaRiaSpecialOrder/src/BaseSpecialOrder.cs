@@ -628,6 +628,10 @@ namespace WeltaRia.SpecialOrder
 
                 if (oDR == DialogResult.Yes)
                 {
+                    if (!ValidData())
+                    {
+                        return;
+                    }
                     GetData(false, false, false);
                 }
 
@@ -1283,7 +1287,12 @@ namespace WeltaRia.SpecialOrder
         private void btnSave_Click(object sender, System.EventArgs e)
         {
             // The designer sets DialogResult.OK on btnSave, so the dialog closes after this
-            // handler returns.
+            // handler returns unless the entered data is invalid.
+            if (!ValidData())
+            {
+                this.DialogResult = DialogResult.None;
+                return;
+            }
             GetData(false, false, false);
         }
 
