@@ -494,9 +494,8 @@ namespace DorroTo.GroupGrid.Aggregates
 
         public void Add(object Value)
         {
-            // Value is dereferenced with no null check, so a null value throws once no "Yes" has
-            // been seen.
-            if (!bValue && Value.ToString().Equals("Yes", StringComparison.OrdinalIgnoreCase))
+            // Null values are skipped.
+            if (!bValue && Value != null && Value.ToString().Equals("Yes", StringComparison.OrdinalIgnoreCase))
                 bValue = true;
         }
 
@@ -529,8 +528,10 @@ namespace DorroTo.GroupGrid.Aggregates
 
         public void Add(object Value)
         {
+            // Null values are skipped.
+            if (Value == null)
+                return;
             bHasRun = true;
-            // Value is dereferenced with no null check, so a null value throws here.
             if (!Value.ToString().Equals("Yes", StringComparison.OrdinalIgnoreCase))
                 bValue = false;
         }
