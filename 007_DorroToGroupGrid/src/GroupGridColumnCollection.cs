@@ -36,12 +36,13 @@ namespace DorroTo.GroupGrid
         }
 
         /// <summary>
-        /// Dictionary is null until the first item is added, so this relies on the collection being
-        /// non-empty.
+        /// Dictionary is null until the first item is added, so a collection with no columns yet
+        /// reports no match.
         /// </summary>
         public bool TryGetValue(string key, out GroupGridColumn column)
         {
-            return this.Dictionary.TryGetValue(key, out column);
+            column = null;
+            return this.Dictionary != null && this.Dictionary.TryGetValue(key, out column);
         }
     }
 }
