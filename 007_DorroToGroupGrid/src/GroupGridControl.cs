@@ -251,9 +251,10 @@ namespace DorroTo.GroupGrid {
                 // long as CollectionIndex is right.
                 iGCell Cell = NewRow.Cells[m_oGroupGridColumnToIGridColumnIndex[Row[i].CollectionIndex]];
                 object obj2 = Row[i].Value;
-                // Null and any casing of "not found" become the m_sNotFound instance itself.
-                // Custom sort and the aggregates recognise it by reference.
-                if ((obj2 == null) || obj2.ToString().Equals("not found", StringComparison.OrdinalIgnoreCase)) {
+                // Null and any casing of "not found" or of m_sNotFound become the m_sNotFound
+                // instance itself. Custom sort and the aggregates recognise it by reference.
+                if ((obj2 == null) || obj2.ToString().Equals("not found", StringComparison.OrdinalIgnoreCase) ||
+                    obj2.ToString().Equals(m_sNotFound, StringComparison.OrdinalIgnoreCase)) {
                     obj2 = m_sNotFound;
                 }
                 format = new GroupGridCellFormat(new CellValue(-1, obj2), index);
@@ -532,10 +533,10 @@ namespace DorroTo.GroupGrid {
             if (this.Rows.Count > 0) {
                 BeginSelecting();
                 int n = 0;
-                // index is the first row to look at. The loop runs while n <= total, so up to
-                // total + 1 selectable rows can be selected. Rows that are not selectable, such as
+                // index is the first row to look at. The loop runs while n < total, so up to
+                // total selectable rows can be selected. Rows that are not selectable, such as
                 // summary rows, are not counted.
-                for (int i = index; i < this.Rows.Count && total >= n; i++) {
+                for (int i = index; i < this.Rows.Count && total > n; i++) {
                     if (this.Rows[i].Type == iGRowType.AutoGroupRow) { //if it's a new group, select all the children as well. 
                         // Child rows inside a group count toward total. The returned index points
                         // at the row after the group.
@@ -742,10 +743,10 @@ namespace DorroTo.GroupGrid {
         protected override void OnPaint(PaintEventArgs e) {
             base.OnPaint(e);
             if (m_bLoading) {
-                // Size and position come from the word "Loading", centred using the control's Left
-                // and Top.
+                // Size and position come from the word "Loading", centred in the control's own
+                // client coordinates.
                 Size messageSize = e.Graphics.MeasureString("Loading", this.Font).ToSize();
-                Point location = new Point(base.Left + base.Width / 2 - messageSize.Width / 2, base.Top + base.Height / 2 - messageSize.Height / 2);
+                Point location = new Point(base.Width / 2 - messageSize.Width / 2, base.Height / 2 - messageSize.Height / 2);
                 if (e.ClipRectangle.IntersectsWith(new Rectangle(location, messageSize))) {
                     using (GraphicsPath path = new GraphicsPath()) {
                         using (Graphics graphics = CreateGraphics()) {
@@ -1348,7 +1349,7 @@ namespace DorroTo.GroupGrid {
 
         /// <summary>
         /// Selects every selectable row under a group, counting them in count. With total &gt; 0,
-        /// nested group rows are not selected or counted, and the walk stops once count exceeds
+        /// nested group rows are not selected or counted, and the walk stops once count reaches
         /// total. Returns the index of the row where the walk stopped, which the callers take as
         /// the row after the group.
         /// </summary>
@@ -1375,7 +1376,7 @@ namespace DorroTo.GroupGrid {
                 } else {
                     index++;
                 }
-                if ((total > 0) && (count > total)) {
+                if ((total > 0) && (count >= total)) {
                     break;
                 }
                 num3 = base.Rows[index].Level;
