@@ -126,11 +126,11 @@ namespace DorroTo.GroupGrid
 
 
 				// Front numbers decide order when both values are internal, when both are plain,
-				// or when either has a dash and the fronts differ. For example, "99-5" comes
-				// before "100".
+				// or when neither is internal, either has a dash and the fronts differ. For
+				// example, "99-5" comes before "100".
 				if ((quote1.IsInternalReq  && quote2.IsInternalReq) || // req, req
 					(!quote1.IsInternalReq && !quote2.IsInternalReq && !quote1.ContainsDash && !quote2.ContainsDash) || // none, none
-					((quote1.ContainsDash || quote2.ContainsDash) && quote1.FrontNumber != quote2.FrontNumber)) // one is dash && diff numbers
+					((quote1.ContainsDash || quote2.ContainsDash) && !quote1.IsInternalReq && !quote2.IsInternalReq && quote1.FrontNumber != quote2.FrontNumber)) // one is dash && diff numbers
 				{
                     return quote1.FrontNumber.CompareTo(quote2.FrontNumber);
 				}
