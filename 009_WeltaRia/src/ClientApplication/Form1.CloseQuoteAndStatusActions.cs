@@ -446,7 +446,10 @@ namespace WeltaRia.ClientApplication
                 {
                     if (ZALDETIABox.Show(CenterpointResources.Strings.AreYouSureYouWantToCalculateLeadTimeForThisQuoteDoingSoWillSaveTheQuoteAndCloseIt, CenterpointResources.Strings.LeadTime, MessageBoxButtons.YesNo) == DialogResult.Yes)
                     {
-                        this.Current_SaveQuote(oSQuote.oCurrentOpenQuote, false, true, false, false, false, false, false, false, false, false, false, QuoteSaveContext.Locked, false);
+                        if (!this.Current_SaveQuote(oSQuote.oCurrentOpenQuote, false, true, false, false, false, false, false, false, false, false, false, QuoteSaveContext.Locked, false))
+                        {
+                            return;
+                        }
                     }
                     else
                     {
@@ -512,8 +515,11 @@ namespace WeltaRia.ClientApplication
                 Current_LTQuote(m_oCQ[QuoteID].oCurrentOpenQuote);
 
                 // If the inner call already closed the quote (manufacturer path), the entry is
-                // gone and this lookup throws.
-                Current_CloseQuote(true, false, m_oCQ[QuoteID].oCurrentOpenQuote);
+                // gone and there is nothing left to close.
+                if (m_oCQ.ContainsKey(QuoteID))
+                {
+                    Current_CloseQuote(true, false, m_oCQ[QuoteID].oCurrentOpenQuote);
+                }
             }
             else
             {
