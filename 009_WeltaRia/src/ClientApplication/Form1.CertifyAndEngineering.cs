@@ -199,7 +199,7 @@ namespace WeltaRia.ClientApplication
                                                             DisplayCertifyReport.FormShowReport oReport = new DisplayCertifyReport.FormShowReport(this.Icon, "Certify", AppObject, Quote);
                                                             try
                                                             {
-                                                                dialog = oReport.ShowDialog(this);
+                                                                dialog = (oReport.ShowDialog(this) == DialogResult.OK) ? dialog : DialogResult.Cancel;
                                                             }
                                                             finally
                                                             {
@@ -243,6 +243,10 @@ namespace WeltaRia.ClientApplication
                                                             if (dialog != DialogResult.Yes)
                                                             {
                                                                 dialog = DialogResult.Cancel;
+                                                            }
+                                                            else
+                                                            {
+                                                                dialog = DialogResult.OK;
                                                             }
                                                         }
                                                     }
