@@ -338,7 +338,7 @@ namespace WeltaRia.ClientApplication
 				{
 					oSR.ShowDialog(this);
 				}
-				bool printed = true;
+				bool printed = false;
 
 				//THIS IS WHERE ALL OF THE ACTUAL REPORT PRINTING STUFF HAPPENS.
 				if (oSR.DialogResult == DialogResult.OK)
