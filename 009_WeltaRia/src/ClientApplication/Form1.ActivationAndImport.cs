@@ -247,7 +247,7 @@ namespace WeltaRia.ClientApplication
                 {
                     clsQuotation oQuote;
                     oQuote = oQuickFindForm.Quote;
-                    if (oQuickFindForm.NeedToSaveQuote)
+                    if (oQuickFindForm.NeedToSaveQuote && oQuote != null)
                     {
                         SimpleQuoteOperations oSQO = new SimpleQuoteOperations(AppObject);
                         oSQO.SaveQuote(oQuote, false, false);
@@ -279,11 +279,11 @@ namespace WeltaRia.ClientApplication
                     else
                     {
                         ArrayList quotesToHighlight = new ArrayList();
-                        quotesToHighlight.Add(oQuote.QuotationID);
+                        quotesToHighlight.Add(oQuote != null ? oQuote.QuotationID : oQuickFindForm.QuoteID);
                         projectControl1.AddRecentQuotes(quotesToHighlight);
 
-                        projectControl1.UpdateQuote(oQuote.QuotationID);
-                        projectControl1.SelectQuote(oQuote.QuotationID, false);
+                        projectControl1.UpdateQuote(oQuote != null ? oQuote.QuotationID : oQuickFindForm.QuoteID);
+                        projectControl1.SelectQuote(oQuote != null ? oQuote.QuotationID : oQuickFindForm.QuoteID, false);
                     }
 
                     // When the dialog returned no quote object, the child type is looked up by ID.
