@@ -132,9 +132,8 @@ namespace WeltaRia.ClientApplication
 				{
 					if (AppObject.User.Manufacturer)
 					{
-						// The manufacturer branch does not take the returned ID, so projectID
-						// keeps the caller's value there.
-						this.AppObject.RemoteDataAccessSQL.GetProjectID(projectName, opportunityID, this.AppObject.AppConfig.ProjectLevelDataForOpportunities);
+						// The manufacturer branch takes the ID from the remote SQL store.
+						projectID = this.AppObject.RemoteDataAccessSQL.GetProjectID(projectName, opportunityID, this.AppObject.AppConfig.ProjectLevelDataForOpportunities);
 
 					}
 					else
@@ -539,9 +538,8 @@ namespace WeltaRia.ClientApplication
 		}
 
 		/// <summary>
-		/// Walks the child links recursively and adds each reachable quote to the list. Only the
-		/// link back to the caller and self-links are skipped, so longer cycles or shared relatives
-		/// can add the same quote more than once.
+		/// Walks the child links recursively and adds each reachable quote to the list. The link
+		/// back to the caller, self-links and quotes already in the list are skipped.
 		/// </summary>
 		private void FindChildQuoteForForcast(ref List<clsQuotation> oQuoteList, clsQuotation oQuote, Guid gPreviousID)
 		{
@@ -566,7 +564,7 @@ namespace WeltaRia.ClientApplication
 						bOpen = (oChildQuote != null);
 					}
 
-					if (oChildQuote != null && bOpen)
+					if (oChildQuote != null && bOpen && !oQuoteList.Exists(q => q.QuotationID == oChildQuote.QuotationID))
 					{
 						oQuoteList.Add(oChildQuote);	  
 						FindChildQuoteForForcast(ref oQuoteList, oChildQuote, oQuote.QuotationID);
@@ -603,7 +601,7 @@ namespace WeltaRia.ClientApplication
 						bOpen = (oParentQuote != null);
 					}
 
-					if (oParentQuote != null && bOpen)
+					if (oParentQuote != null && bOpen && !oQuoteList.Exists(q => q.QuotationID == oParentQuote.QuotationID))
 					{
 						oQuoteList.Add(oParentQuote);
 						FindChildQuoteForForcast(ref oQuoteList, oParentQuote, oQuote.QuotationID);
@@ -722,9 +720,9 @@ namespace WeltaRia.ClientApplication
 					foreach (Guid key in quoteLimitedInfo.Keys)
 					{
 						// Quote shells are not deleted directly. Their shell flag is cleared and
-						// saved, and then they are marked for local deletion. This is done even
-						// when the shell is open in a tab.
-						if (quoteLimitedInfo[key].QuoteShell)
+						// saved, and then they are marked for local deletion. Shells open in a
+						// tab are skipped.
+						if (quoteLimitedInfo[key].QuoteShell && !quotesNotDeleted.Contains(key))
 						{
 							clsQuotation brief = this.oSQO.LoadQuote(key, false, false, AppObject.AppConfig.ApplicationName, false);
 							brief.QuoteShell = false;
