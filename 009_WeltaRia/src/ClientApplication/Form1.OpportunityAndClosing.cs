@@ -481,14 +481,14 @@ namespace WeltaRia.ClientApplication
                     // This programming point runs even when an earlier step already set e.Cancel,
                     // and it can only add a cancel, never clear one.
                     m_oProgrammingPoints.ApplicationClosing(closingApplicationParam);
-                    if (closingApplicationParam.Cancel)
+                    if (closingApplicationParam.Cancel || e.Cancel)
                     {
                         e.Cancel = true;
                         return;
                     }
 
-                    // The temporary saved quotes are deleted even when e.Cancel is already true at
-                    // this point.
+                    // The temporary saved quotes are deleted only when the shutdown has not been
+                    // cancelled.
                     if (!AppObject.User.Manufacturer)
                     {
                         AppObject.LocalDataAccess.DeleteTemporarySavedQuotes();
