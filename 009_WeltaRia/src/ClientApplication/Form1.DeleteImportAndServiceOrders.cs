@@ -137,9 +137,9 @@ namespace WeltaRia.ClientApplication
             // telling it the outcome.
             var afterDeleteQuoteData = new ProgrammingPoints.AfterQuoteDeleteData(AppObject, oClosingQuote, deleted);
             m_oProgrammingPoints.AfterQuoteDelete(afterDeleteQuoteData);
-            // Return marks are undone even when the delete did not happen or was not attempted, as
-            // long as the quote loaded and holds returns.
-            if (oClosingQuote != null && oClosingQuote.ContainsReturns)
+            // Return marks are undone only when the delete happened, the quote loaded and it holds
+            // returns.
+            if (deleted && oClosingQuote != null && oClosingQuote.ContainsReturns)
             {
                 OnDeleteReturnQuote(oClosingQuote);
             }
@@ -189,7 +189,7 @@ namespace WeltaRia.ClientApplication
                                         clsQuotation childQuote = oSQO.LoadQuote(qrs.ChildID, false, false, AppObject.AppConfig.ApplicationName, false);
                                         // Quotes with Source status are skipped, so they never
                                         // keep a return mark alive.
-                                        if (childQuote != null && childQuote.Status != QuoteStatus.Source)
+                                        if (childQuote != null && childQuote.QuotationID != oQuote.QuotationID && childQuote.Status != QuoteStatus.Source)
                                         {
                                             foreach (clsLineItemMaster clim in childQuote.LineItemMasters)
                                             {
@@ -200,7 +200,8 @@ namespace WeltaRia.ClientApplication
                                                         // The line being deleted is excluded by its own ID,
                                                         // since the deleted quote may still be among the
                                                         // original's child quotes.
-                                                        if ((cli.LineItemID != li.LineItemID) && (cli.SourceLineItem == pli.LineItemID))//Check the SLID to see if it is currently being returned
+                                                        foreach (clsLineItem opli in plim.LineItems)
+                                                        if ((cli.LineItemID != li.LineItemID) && (cli.SourceLineItem == opli.LineItemID))//Check the SLID to see if it is currently being returned
                                                         {
                                                             hasOtherReturnQuotes = true;
                                                         }
