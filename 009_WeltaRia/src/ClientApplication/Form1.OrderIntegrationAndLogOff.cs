@@ -84,7 +84,7 @@ namespace WeltaRia.ClientApplication {
           ReturnCodes retValue = this.AppObject.RemoteDataAccess.IsQuoteLocked(quote.QuotationID, ref lockCode);
           // The lock code is read only when the call returns this code; on any other return
           // nothing is shown.
-          if (retValue == ReturnCodes.BadProgram) {
+          if (retValue == ReturnCodes.Success) {
             LockReason lockReason = (LockReason)lockCode;
             switch (lockReason) {
               case LockReason.NotLocked:
