@@ -643,6 +643,8 @@ namespace WeltaRia.ClientApplication {
                     if (QuoteID != Guid.Empty) {
                         if (LoadReturnQuotes(out ParentQuote, out ChildQuote, QuoteID)) {
                             bShouldMoveOn = true;
+                        } else {
+                            return;
                         }
                     } else {
                         Current_NewQuote(AppObject.AppConfig.DefaultProjectName, AppObject.AppConfig.DefaultQuoteName, false, ChildQuoteTypes.Return, Guid.Empty, true, Guid.Empty);
