@@ -50,8 +50,7 @@ namespace WeltaRia.ClientApplication
                 if (Form_LoadQuote(originID, out curOpenOriginQuote, true, true, ref curOpenOrigin))
                 {
                     // Only the first entry of LIMsToCopy is copied; an empty list throws here, and
-                    // the catch then hides the window and returns true, because InputDataPerformed
-                    // is still at its initial value.
+                    // the catch then reports the failure to the vendor and returns false.
                     Guid liMasterID = options.LIMsToCopy[0];
 
                     // An empty target ID means the vendor wants a new quote, so a fresh ID is
@@ -101,11 +100,13 @@ namespace WeltaRia.ClientApplication
                                     targetQuote.QuotationID, copiedLine, InputData,
                                     ref sPerformRequestMessage, DateTime.Now);
 
-                                // The &= keeps a failed edit marked as failed even when the save
-                                // succeeds, so either failure sends the user to the prompt.
-                                InputDataPerformed &= Current_SaveQuote(m_oQuoteControl.CurrentQuote,
-                                    false, true, true, true, true, false, false, false, false, false,
-                                    false, QuoteSaveContext.Modification, false);
+                                // The save runs only after a successful edit, so a failed edit is
+                                // not written before the prompt; a failed save still sends the
+                                // user to the prompt.
+                                if (InputDataPerformed)
+                                    InputDataPerformed &= Current_SaveQuote(m_oQuoteControl.CurrentQuote,
+                                        false, true, true, true, true, false, false, false, false, false,
+                                        false, QuoteSaveContext.Modification, false);
 
                                 // On failure the user can choose to keep the quote open and finish
                                 // the change by hand, which counts as success; otherwise the quote
@@ -163,12 +164,17 @@ namespace WeltaRia.ClientApplication
                     HideMe();
                 }
             }
-            catch
+            catch (Exception except)
             {
-                // An exception closes the target quote without reporting anything to the vendor,
-                // and the method returns whatever InputDataPerformed held when it was thrown.
+                // An exception closes the target quote, reports the error to the vendor and
+                // marks the request as failed.
+                InputDataPerformed = false;
+                m_oVendorHost.AddMessage(
+                    "An error occurred while trying to perform the edit: " +
+                    except.Message);
                 if (m_oCQ.ContainsKey(targetID))
                     Current_CloseQuote(true, false, m_oCQ[targetID].oCurrentOpenQuote);
+                m_oVendorHost.FireEmptyQuoteClosedEvent();
                 HideMe();
             }
 
@@ -420,10 +426,15 @@ namespace WeltaRia.ClientApplication
                     HideMe();
                 }
             }
-            catch
+            catch (Exception except)
             {
+                InputDataPerformed = false;
+                m_oVendorHost.AddMessage(
+                    "An error occurred while trying to perform the edit: " +
+                    except.Message);
                 if (m_oCQ.ContainsKey(QuoteID))
                     Current_CloseQuote(true, false, m_oCQ[QuoteID].oCurrentOpenQuote);
+                m_oVendorHost.FireEmptyQuoteClosedEvent();
                 HideMe();
             }
 
@@ -512,12 +523,20 @@ namespace WeltaRia.ClientApplication
                     HideMe();
                 }
             }
-            catch
+            catch (Exception except)
             {
+                if (this.m_oVendorHost != null)
+                    m_oVendorHost.AddMessage(
+                        "An error occurred while trying to create the quote: " +
+                        except.Message);
+
                 // An empty ID means the exception came before the target ID was assigned, so there
                 // is no quote to close.
                 if (targetQuoteID != Guid.Empty && m_oCQ.ContainsKey(targetQuoteID))
                     Current_CloseQuote(true, false, m_oCQ[targetQuoteID].oCurrentOpenQuote);
+
+                if (this.m_oVendorHost != null)
+                    m_oVendorHost.FireEmptyQuoteClosedEvent();
 
                 HideMe();
             }
@@ -687,8 +706,8 @@ namespace WeltaRia.ClientApplication
             }
             catch (Exception except)
             {
-                // Unlike the other vendor handlers, this one reports the exception text to the
-                // vendor and fires the closed event, so the vendor is not left waiting.
+                // The exception text is reported to the vendor and the closed event is fired, so
+                // the vendor is not left waiting.
                 m_oVendorHost.AddMessage(
                     "An error occurred while trying to perform the edit: " +
                     except.Message);
@@ -780,10 +799,12 @@ namespace WeltaRia.ClientApplication
             }
             catch
             {
-                // On an exception the open quote is closed, and the vendor gets neither a message
-                // nor a closed event.
+                // On an exception the open quote is closed, and the vendor gets a message and a
+                // closed event.
+                m_oVendorHost.AddMessage(Strings.TheVendorQuoteForPONumber + PONumber.ToString() + Strings.CouldNotBeUpdated);
                 if (this.m_oCQ.ContainsKey(QuoteID) && this.m_oCQ[QuoteID].oCurrentOpenQuote != null)
                     Current_CloseQuote(true);
+                m_oVendorHost.FireEmptyQuoteClosedEvent();
             }
         }
 
