@@ -699,6 +699,7 @@ namespace WeltaRia
                                         quoteNeedsSave = true;
 
                                     var lineItemMasterManager = new LineItemMasterManager(addParams.AppObject.DataAccess);
+                                    var quoteChanged = quoteNeedsSave;
 
 
                                     // A quote open in the container is saved later by its editor;
@@ -747,9 +748,9 @@ namespace WeltaRia
                                             result = lineItemMasterManager.Add(addParams.TargetQuoteID, copiedLIM, AppObject.User.Manufacturer, targetQuote.HashCodeTypeVersion);
                                             // For non-manufacturers, Add has already saved the
                                             // line itself, so a full EditQuote would only repeat
-                                            // work, unless a later step sets quoteNeedsSave again.
+                                            // work, unless the quote itself was changed above.
                                             if (!AppObject.User.Manufacturer)
-                                                quoteNeedsSave = false; //line was saved via stored procedure, dont need full save
+                                                quoteNeedsSave = quoteChanged; //line was saved via stored procedure, dont need full save
                                         }
 
                                         if (result)
