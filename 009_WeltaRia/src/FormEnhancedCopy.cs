@@ -314,6 +314,7 @@ namespace WeltaRia
 		private bool PopulateLineItemMastersWithGrid()
 		{
 			List<clsLineItemMaster> LIMsForDeletion = new List<clsLineItemMaster>();
+			bool bSucceeded = false;
 
 			try
 			{
@@ -461,6 +462,7 @@ namespace WeltaRia
 					}
 				}
 
+				bSucceeded = true;
 				return true;
 			}
 			catch
@@ -469,11 +471,14 @@ namespace WeltaRia
 			}
 			finally
 			{
-				// This also runs on failure, so dropped lines leave the list even when false is
-				// returned.
-				foreach(clsLineItemMaster deletedLIM in LIMsForDeletion)
+				// Dropped lines leave the list only on success, so grid rows keep matching list
+				// entries when false is returned.
+				if(bSucceeded)
 				{
-					m_oLIMList.Remove(deletedLIM);
+					foreach(clsLineItemMaster deletedLIM in LIMsForDeletion)
+					{
+						m_oLIMList.Remove(deletedLIM);
+					}
 				}
 			}
 		}
