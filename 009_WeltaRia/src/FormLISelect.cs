@@ -216,10 +216,6 @@ namespace WeltaRia
 			this.oUnselQuote = oUnselQuote;
 			this.oSelQuote = oSelQuote;
 
-			oListedItems.Tax3 = oSelQuote.Tax3;
-			oListedItems.Tax4 = oSelQuote.Tax4;
-			oListedItems.ClientTaxCodeID = oSelQuote.ClientTaxCodeID;
-
 			// The caption prefers the unselected quote's name and number over the selected one's.
 			if (this.oUnselQuote != null)
 			{
@@ -257,6 +253,10 @@ namespace WeltaRia
 					this.oSelQuote.Status = QuoteStatus.Prospect;
 				}
 			}
+
+			oListedItems.Tax3 = this.oSelQuote.Tax3;
+			oListedItems.Tax4 = this.oSelQuote.Tax4;
+			oListedItems.ClientTaxCodeID = this.oSelQuote.ClientTaxCodeID;
 		}
 
 		public FormLISelect(AProgrammingPoints programmingPoints,
@@ -342,7 +342,7 @@ namespace WeltaRia
 
 			m_bLockLinesWithLockType = oSetup.LockLinesWithLockType;
 			// Bid quotes never offer select all, select none or remove, whatever the setup says.
-			if (oSelQuote.Status == QuoteStatus.Bid)
+			if (this.oSelQuote.Status == QuoteStatus.Bid)
 			{
 	            btnSelectAll.Visible = false;
 	            btnSelectNone.Visible = false;
@@ -610,7 +610,7 @@ namespace WeltaRia
 			}
 			set
 			{
-				btnEdit.Visible = false;
+				btnEdit.Visible = value;
 			}
 		}
 		public bool ShowQuoteName
@@ -1034,20 +1034,20 @@ namespace WeltaRia
 		}
 
 		/// <summary>
-		/// Completing requires at least one master before saving, a successful save, and a nonzero
+		/// Completing requires a successful save, at least one master after saving, and a nonzero
 		/// sum of line quantities. Quantities of 2 and -2 sum to 0 and are rejected.
 		/// </summary>
 		private void btnOrder_Click(object sender, System.EventArgs e)
 		{
 			bool bQuickOrderSuccess = true;
-			if(oSelQuote.LineItemMasters.Count == 0)
-			{
-				bQuickOrderSuccess = false;
-			}
 			// SAVE ANY DATA THAT HAS CHANGED
 			if(SaveData() == false)
 			{
 				return;
+			}
+			if(oSelQuote.LineItemMasters.Count == 0)
+			{
+				bQuickOrderSuccess = false;
 			}
 			// VERIFY QUANTITIES MORE THAN ZERO
 			float f = 0;
@@ -1279,7 +1279,7 @@ namespace WeltaRia
 				if((bool)dvrRow.Cells["columnEdited"].Value)
 				{
 					clsLineItemMaster oLIM = FindLIM(oListedItems, (Guid)dvrRow.Cells["columnLIMGuid"].Value);//Selected item's LIM.						
-					clsLineItem oLI = null;
+					clsLineItem oLI = FindLI(oListedItems, (Guid)dvrRow.Cells["columnLIGuid"].Value);
 					clsLineItemMaster oSourceLIM = FindLIM(oUnselQuote, (Guid)dvrRow.Cells["columnLIMGuid"].Value);//Source LIM.
 					clsLineItem oSourceLI = null; //Source LI
 					if(oSourceLIM != null)
@@ -1291,7 +1291,7 @@ namespace WeltaRia
 							SetLineItemQuantity(oLI, oSourceLI.Quantity, true);
 							oSourceLI = oLI;
 						}
-						oLIM.Quantity = oSourceLI.Quantity;
+						if(oSourceLI != null) oLIM.Quantity = oSourceLI.Quantity;
 						oSourceLIM = oLIM;
 					}
 					oLIM = FindLIM(oListedItems, (Guid)dvrRow.Cells["columnLIMGuid"].Value);//Selected item's LIM.						
@@ -1305,7 +1305,7 @@ namespace WeltaRia
 							SetLineItemQuantity(oLI, oSourceLI.Quantity, true);
 							oSourceLI = oLI;
 						}
-						oLIM.Quantity = oSourceLI.Quantity;
+						if(oSourceLI != null) oLIM.Quantity = oSourceLI.Quantity;
 						oSourceLIM = oLIM;
 					}
 				}
@@ -1349,7 +1349,7 @@ namespace WeltaRia
 					}
 					foreach(clsLineItem oLI in oLIM.LineItems)
 					{
-						// Every listed line must have a grid row. A missing one throws.
+						// Every listed line that is not hidden must have a grid row. A missing one throws.
 						DataGridViewRow dvrRow = FindRowLI(oLI.LineItemID);
 
 						if(dvrRow != null)
@@ -1375,7 +1375,7 @@ namespace WeltaRia
 								sqd.SaveData(dvrRow, oSourceLI, oTempLI);
 							}
 						}
-						else
+						else if(!m_HiddenLineIDs.Contains(oLI.SourceLineItem))
 						{
 							// INVALID DataGridView
 							throw new NoNullAllowedException("Corrupted Quote Table.");
@@ -2056,7 +2056,7 @@ namespace WeltaRia
             bool bSuccess = false;
 
             // Save prior line number so item doesn't jump to the end after editing
-            int lineItemNumber = -1;
+            int lineItemNumber = oLIM.Number;
             float oldPriceAdjustmentFactor = -1;
 
 
@@ -2337,6 +2337,7 @@ namespace WeltaRia
 										return false;
 									}
 									Cursor.Current = Cursors.WaitCursor;
+									bSuccess = true;
 
 									if(fso.UpdateQuoteStatus)
 									{
