@@ -236,7 +236,10 @@ namespace WeltaRia
             this.m_bNeedToSaveQuote = true;
           }
           m_oQuote = DownloadQuote(m_gQuoteID, LoadLines);
-          LoadLineItems(m_oQuote);
+          if (m_oQuote != null)
+          {
+            LoadLineItems(m_oQuote);
+          }
         }
         // The quote counts as valid as soon as an ID is found, even when the import is deferred.
         m_bValidQuote = true;
