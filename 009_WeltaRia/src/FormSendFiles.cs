@@ -310,7 +310,7 @@ namespace WeltaRia
             foreach (string file in files)
             {
                 FileInfo fi = new FileInfo(file);
-                if (fi.Exists)
+                if (fi.Exists && !file.Substring(m_sApplicationPath.Length).StartsWith(@"\Save"))
                 {
                     // The target folder exists because CreateSupportDirectory mirrored the tree
                     // before any copying.
