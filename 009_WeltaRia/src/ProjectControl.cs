@@ -110,6 +110,10 @@ namespace WeltaRia
         //.-----------------------------------------------------------------------
         protected override void Dispose(bool disposing)
         {
+            if (disposing && this.projectControlTreeMfr1 != null)
+            {
+                RemoveEventsForProjectControlTreeMfr();
+            }
             if (disposing && components != null)
             {
                 components.Dispose();
@@ -785,7 +789,7 @@ namespace WeltaRia
         /// </summary>
         public void FinishProjectFolderUpdate(ReasonForLocalDownloadMessage oUpdateProjectTreeMode)
         {
-            if (!m_bDisableUpdates && !fIsManufacturer)
+            if (!m_bDisableUpdates && !fIsManufacturer && projectControlTree1 != null)
             {
                 projectControlTree1.EndUpdate(oUpdateProjectTreeMode);
             }
