@@ -132,7 +132,7 @@ namespace WeltaRia
 				switch (nodeStruct.eZALDETIANodeType)
 				{
 					case ZALDETIAProjectTreeNodeType.ProjectName:
-						if ((eType == SearchTypes.ProjectName) || (eType == SearchTypes.NoFilter))
+						if ((eType == SearchTypes.NoFilter) || ((eType == SearchTypes.ProjectName) && (node.Text.ToLower().IndexOf(sQuery) != -1)))
 						{
 							SearchProject(node);
 						}
@@ -162,9 +162,9 @@ namespace WeltaRia
 				if (node.Nodes.Count > 0)
 					SearchNodes(node.Nodes, eType, sQuery);
 			}
-			// Checked at the end of every recursive call, so the notice is added by the first call
-			// that finishes with an empty list.
-			if (this.ListViewResults.Items.Count <= 0)
+			// Checked only when the top-level call finishes, so the notice is added once the whole
+			// tree has been searched with an empty list.
+			if (object.ReferenceEquals(nodes, treeView1.Nodes) && (this.ListViewResults.Items.Count <= 0))
 			{
 				item = new ListViewItem();
 				item.Text = "No matches were found";
