@@ -477,6 +477,8 @@ namespace WeltaRia
 						// and is also replaced.
 						if (GetTTDisplayNameOverride(displayName, item) == displayName)
 							displayName = oAO.AppConfig.SystemNameRetailQuoteSingularCaps + " Number";
+						else
+							displayName = GetTTDisplayNameOverride(displayName, item);
 
 						sb.AppendFormat("{0}: {1}", displayName, quoteNodeData.QuoteNumber);
 					}
