@@ -626,6 +626,8 @@ namespace WeltaRia
                     if (LIM.ReorderFlag != dbLIM.ReorderFlag
                         || (LIM.ReorderDetails != null && LIM.ReorderDetails.CompareReorderDetails(dbLIM.ReorderDetails)))
                     {
+                        dbLIM.ReorderFlag = LIM.ReorderFlag;
+                        dbLIM.ReorderDetails = LIM.ReorderDetails;
                         bSaveDone = true;
                     }
 

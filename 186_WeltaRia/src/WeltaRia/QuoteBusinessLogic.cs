@@ -1604,10 +1604,11 @@ namespace WeltaRia
                             }
                         }
                     }
-                    // Reorder changes only mark the quote dirty; they are not copied into the
-                    // clone.
+                    // Reorder changes are copied into the clone and mark the quote dirty.
                     if (oLIMOCurrentQuote.ReorderFlag != oLIMOQuoteCopy1.ReorderFlag || (oLIMOCurrentQuote.ReorderDetails != null && oLIMOCurrentQuote.ReorderDetails.CompareReorderDetails(oLIMOQuoteCopy1.ReorderDetails)))
                     {
+                        oLIMOQuoteCopy1.ReorderFlag = oLIMOCurrentQuote.ReorderFlag;
+                        oLIMOQuoteCopy1.ReorderDetails = oLIMOCurrentQuote.ReorderDetails;
                         bSetDirtyIsNecessary = true;
                     }
                 }
