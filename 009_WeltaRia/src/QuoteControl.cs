@@ -1101,15 +1101,15 @@ namespace WeltaRia
             }
             set
             {
-                int quotePosition = 0;
+                int quotePosition = -1;
                 if (value != null)
                 {
                     quotePosition = this.GetQuoteTabPosition(value.QuotationID);
                 }
 
-                // Only positions above 0 are selected. A quote at index 0 is never selected
-                // through this setter, and -1 means the quote is not open.
-                if (quotePosition > 0)
+                // Any open position, including index 0, is selected. -1 means the quote is not
+                // open or no quote was given.
+                if (quotePosition >= 0)
                 {
                     m_tcQuoteLevel.SelectedIndex = quotePosition;
                 }
