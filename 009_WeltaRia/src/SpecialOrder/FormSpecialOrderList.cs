@@ -1063,6 +1063,7 @@ namespace WeltaRia.SpecialOrder
                     if (AppObject.AppConfig.SwitchToLatestDBSchemaVersion && iQuoteVersion != ZALDETIA.CommonLibrary.Quotation.QuoteRowSchemaVersions.SMARTLINEITEM)
                     {
                         MessageBox.Show(WeltaRia.CenterpointResources.Strings.MustConvertQuoteToLatestSchema, WeltaRia.CenterpointResources.Strings.SpecialOrder);
+                        AppObject.RemoteDataAccessSQL.UnlockQuote(lineInfo.QuoteID, AppObject.User.UserID);
                         return;
                     }
                     ZALDETIA.CommonLibrary.Quotation.clsLineItem lineInfoItem = AppObject.RemoteDataAccessSQL.LoadLineItem(lineInfo.LineItemID, iQuoteVersion);
@@ -1304,6 +1305,7 @@ namespace WeltaRia.SpecialOrder
                         Cursor.Current = Cursors.Default;
                     }
                     form.Dispose();
+                    AppObject.RemoteDataAccessSQL.UnlockQuote(lineInfo.QuoteID, AppObject.User.UserID);
                 }
                 }
         }
@@ -1408,7 +1410,8 @@ namespace WeltaRia.SpecialOrder
                         // The same index is used for the list view and for the selected quote's
                         // cached line list.
                         listItems.Items[iIndex].SubItems[5].Text = Updater.Comments;
-                        ((ZALDETIA.CommonLibrary.SpecialOrderDisplayList)lstvQuote.SelectedItems[0].Tag)[iIndex].UserComments = Updater.Comments;
+                        if (AppObject.AppConfig.SpecialOrderShowQuoteListView)
+                            ((ZALDETIA.CommonLibrary.SpecialOrderDisplayList)lstvQuote.SelectedItems[0].Tag)[iIndex].UserComments = Updater.Comments;
                     }
                 }
                 Updater.Close();
@@ -1883,7 +1886,7 @@ namespace WeltaRia.SpecialOrder
         {
             if (UserID == Guid.Empty)
                 return "None";
-            if (m_oUserInfo.ContainsKey(UserID))
+            if (m_oUserInfo.ContainsKey(UserID) && m_oUserInfo[UserID] != null)
                 return m_oUserInfo[UserID].UserName;
             else
                 return AppObject.RemoteDataAccessSQL.GetUserName(UserID);
