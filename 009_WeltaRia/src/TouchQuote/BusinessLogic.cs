@@ -83,7 +83,8 @@ namespace WeltaRia.TouchQuote
                     UnitConfig.LoadXml(xml);
                 }
 
-                // UnitConfig is dereferenced even when the uncompressed xml was empty.
+                // UnitConfig is read only when the uncompressed xml was not empty.
+                if (UnitConfig != null)
                 foreach (XmlNode node in UnitConfig.DocumentElement.SelectSingleNode("windowsets").ChildNodes)
                 {
                     int wsid = Convert.ToInt32(node.SelectSingleNode("wsid").Attributes["Value"].Value);
