@@ -656,7 +656,7 @@ namespace WeltaRia.TouchQuote {
                 return;
             }
 
-            var oQuote = m_oQuote;
+            var oQuote = Project;
 
             // The relationship gives the copy its name, and the quote number is cleared so the
             // copy does not keep the source's number.
