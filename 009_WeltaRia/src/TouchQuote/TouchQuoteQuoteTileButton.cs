@@ -155,6 +155,8 @@ namespace WeltaRia.TouchQuote
                 PropertyChanged(this, new System.ComponentModel.PropertyChangedEventArgs("IsQuotePricingComplete"));
                 PropertyChanged(this, new System.ComponentModel.PropertyChangedEventArgs("IsQuotePricingIncomplete"));
                 PropertyChanged(this, new System.ComponentModel.PropertyChangedEventArgs("QuoteName"));
+                PropertyChanged(this, new System.ComponentModel.PropertyChangedEventArgs("QuoteNumber"));
+                PropertyChanged(this, new System.ComponentModel.PropertyChangedEventArgs("QuoteNumberLabel"));
                 PropertyChanged(this, new System.ComponentModel.PropertyChangedEventArgs("HasCustomerDiscount"));
                 PropertyChanged(this, new System.ComponentModel.PropertyChangedEventArgs("CustomerDiscount"));
                 PropertyChanged(this, new System.ComponentModel.PropertyChangedEventArgs("CustomerDiscountCurrency"));
