@@ -118,7 +118,7 @@ namespace WeltaRia.TouchQuote {
 
             int rjMinute = InitialDateValue.Minute;
             // Rounds the minute to the nearest multiple of MinuteGranularity, ties going down.
-            // With granularity 15, minute 7 gives 0 and 8 gives 15; 53 gives 45 or 60, and 60 has
+            // With granularity 15, minute 7 gives 0 and 8 gives 15; 53 gives 45, since 60 has
             // no matching minute button.
             int remainder = rjMinute % MinuteGranularity;
             if (remainder != 0) {
@@ -126,7 +126,7 @@ namespace WeltaRia.TouchQuote {
                int m2 = m1 + MinuteGranularity;
                int difference1 = Math.Abs(m1 - rjMinute);
                int difference2 = Math.Abs(m2 - rjMinute);
-               rjMinute = difference1 <= difference2 ? m1 : m2;
+               rjMinute = (difference1 <= difference2 || m2 > 59) ? m1 : m2;
             }
 
             // hrFixedUp % 12 turns 12 back into 0, matching the hour button values, where the "12"
