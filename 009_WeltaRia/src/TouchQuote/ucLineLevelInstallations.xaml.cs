@@ -101,9 +101,9 @@ namespace WeltaRia.TouchQuote
             {
                 this.FormIsFinished = true;
                 this.installationsControl.Finished = true;
-                // IsAccepted is set to true here as well, so callers cannot use it to tell Cancel
+                // IsAccepted is set to false here, so callers can use it to tell Cancel
                 // from OK.
-                this.IsAccepted = true;
+                this.IsAccepted = false;
                 this.ResetEvent.Set();
             }
         }
