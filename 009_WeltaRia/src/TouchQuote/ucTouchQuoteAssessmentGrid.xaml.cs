@@ -2456,6 +2456,7 @@ namespace WeltaRia.TouchQuote
 			{
 				// Clearing the stacked configuration removes the mulled unit; the row is then
 				// rebuilt as after a configuration edit.
+				this.RemoveOptionRow();
 				oRowInfo.LIM.TouchQuote.AssessmentStackedUnitConfigurationNative = null;
 				this.UpdateGridAfterConfigureLine(oRowInfo.LIM);
 				this.UpdatePriceTotal();
@@ -2685,9 +2686,10 @@ namespace WeltaRia.TouchQuote
 				this.btnOptionQuantity.Visibility = Visibility.Visible;
 
 
-				bool bDisplayNotesButton;
-				List<NoteRuntimeInformation> oNotes;
-				AProgrammingPoints.GetLineItemNotesForDisplay(this.ProgrammingPoints,
+				bool bDisplayNotesButton = false;
+				List<NoteRuntimeInformation> oNotes = null;
+				if (oLIM.LineItems.Count != 0)
+					AProgrammingPoints.GetLineItemNotesForDisplay(this.ProgrammingPoints,
 					this.HostForm.AppObject, this.CurrentQuote, (clsLineItem)oLIM.LineItems[0], true, out oNotes, out bDisplayNotesButton);
 				m_oAvailableNoteInformation = oNotes;
 
@@ -2770,12 +2772,16 @@ namespace WeltaRia.TouchQuote
 			bool bShowInstallationClicks = this.HostForm.AppObject.AppConfig.UseLineLevelInstallation && !this.IsReadOnly;
 			bool AlreadyFoundAttachableProduct = false;
 			CancelOrUncancelType CancelType = CancelOrUncancelType.None;
+			bool bFirstLine = true;
 			foreach (AssessmentRowInfo oInfo in GetOptionsRows(null))
 			{
 				clsLineItemMaster oLIM = oInfo.LIM;
 				CancelOrUncancelType ThisLIM = CanCancelOrUncancelLine(oLIM);
-				if (CancelType == CancelOrUncancelType.None)
+				if (bFirstLine)
+				{
 					CancelType = ThisLIM;
+					bFirstLine = false;
+				}
 				else if (CancelType != ThisLIM)
 				{
 					CancelType = CancelOrUncancelType.None;
