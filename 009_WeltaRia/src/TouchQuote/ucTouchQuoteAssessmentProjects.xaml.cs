@@ -209,8 +209,8 @@ namespace WeltaRia.TouchQuote
                     GetDateTypeControlForDate(((DateTime)PreviousFollowUpDate).Date).RemoveProject(Project, false);
                 }
 
-                // A project with neither date was filed under the previous list.
-                if ((PreviousAppointmentDate == null) && (PreviousFollowUpDate == null))
+                // A project with no appointment and no displayed follow-up was filed under the previous list.
+                if ((PreviousAppointmentDate == null) && !DisplayEntryForFollowUpDate(PreviousFollowUpDate))
                 {
                     ucPreviousAppts.RemoveProject(Project, true);
                 }
@@ -228,6 +228,7 @@ namespace WeltaRia.TouchQuote
                 txtSearch.Opacity = 1;
                 ProgrammaticallySettingUI = false;
                 UpdateVisibleAppointments(string.Empty);
+                CurrentSearchText = string.Empty;
             }
         }
 
