@@ -57,7 +57,7 @@ namespace WeltaRia
         private static Guid m_gClosedQuoteID = Guid.Empty;
         private static RemoteErrorMessageList m_oErrorMessageList = null;
         private static VendorRemoteHost m_oQuoteClosedEventHolder = null;
-        private WeltaRia.ProgrammingPoints.AProgrammingPoints m_oProgrammingPoints = null;
+        private static WeltaRia.ProgrammingPoints.AProgrammingPoints m_oProgrammingPoints = null;
         #endregion
         #region constructors...
         public VendorRemoteHost()
