@@ -128,7 +128,7 @@ namespace WeltaRia
 		private void btnOK_Click(object sender, System.EventArgs e)
 		{
             bool bIsValid = false;
-            if (m_bUseDynamicSpecialOrderStatus)
+            if (m_bUseDynamicSpecialOrderStatus && m_UseAlternateEntryDynamic)
             {
                 ZALDETIA.CommonLibrary.Quotation.SpecialOrderStatusDynamic DynamicStatus = null;
 
@@ -230,7 +230,7 @@ namespace WeltaRia
 				oLI.SpecialOrderCanCopy = true;
 				// This relies on the item order set in Initialize: index 0 is "No" and index 1 is
 				// "Yes".
-				oLI.SpecialOrderApproval = Convert.ToBoolean(comboApproval.SelectedIndex);
+				oLI.SpecialOrderApproval = (comboApproval.SelectedIndex == 1);
 				
 				if (oLI.SpecialOrderApproval)
 				{
@@ -347,7 +347,7 @@ namespace WeltaRia
                 }
 
                 oLI.SpecialOrderCanCopy = true;
-                oLI.SpecialOrderApproval = Convert.ToBoolean(comboApproval.SelectedIndex);
+                oLI.SpecialOrderApproval = (comboApproval.SelectedIndex == 1);
 
                 if (oLI.SpecialOrderApproval)
                 {
@@ -585,37 +585,35 @@ namespace WeltaRia
 				// from this dialog.
 				bool bQuoteClosed = GetData(oQuote, oLIM, oLI, false, false, false);
 
-                // The ready-for-order handlers run before the lock is taken and before the line is
-                // saved. Invoke is called on the field directly, so at least one handler must have
-                // been added through AddEventOnQuoteReadyForOrder before a quote can close.
-                if ((bQuoteClosed == true) && (oQuote.SpecialOrderEngineerOnOrder == true))
-				{
-                    m_oOrderDelegate.Invoke(oQuote.QuotationID);
-				}
-
 				// The line is saved only if the quote lock is obtained; if it is not, the changes
 				// made above stay in memory and that row is passed over with no message.
 				if (m_oAppObject.RemoteDataAccessSQL.LockQuoteOrContinueLock(oQuote.QuotationID, m_oAppObject.User.UserID))
 				{
+                    // The ready-for-order handlers run after the lock is taken and before the line is
+                    // saved. Invoke is called on the field directly, so at least one handler must have
+                    // been added through AddEventOnQuoteReadyForOrder before a quote can close.
+                    if ((bQuoteClosed == true) && (oQuote.SpecialOrderEngineerOnOrder == true))
+                    {
+                        m_oOrderDelegate.Invoke(oQuote.QuotationID);
+                    }
+
 					m_oAppObject.RemoteDataAccessSQL.UpdateSpecialOrderOpened(oLI.LineItemID, true);
 
 					SaveLineItemChange(oLIM, bQuoteClosed, oQuote);
 				}
+
+                // The quote of each row gets the new status assignment.
+                if(m_bUseDynamicSpecialOrderStatus && m_UseAlternateEntryDynamic && oQuote != null)
+                {
+                    // The status ID is looked up by the text of the selected combo item, not by the
+                    // item's ID.
+                    int NewSOID = m_oAppObject.SpecialOrderStatuses.FindSpecialOrderID(comboStatus.SelectedItem.ToString());
+
+                    System.Guid SpecialOrderAssignment = m_oAppObject.RemoteDataAccessSQL.GetSpecialOrderStatusAssignment(oQuote.QuotationID, NewSOID);
+
+                    m_oAppObject.RemoteDataAccessSQL.SetSpecialOrderAssignment(oQuote.QuotationID, SpecialOrderAssignment);
+                }
 			}
-
-            // oQuote holds whichever quote the loop loaded last, so only the quote of the last row
-            // gets the new status assignment.
-            if(m_bUseDynamicSpecialOrderStatus && oQuote != null)
-            {
-                // The status ID is looked up by the text of the selected combo item, not by the
-                // item's ID.
-                int NewSOID = m_oAppObject.SpecialOrderStatuses.FindSpecialOrderID(comboStatus.SelectedItem.ToString());
-
-                System.Guid SpecialOrderAssignment = m_oAppObject.RemoteDataAccessSQL.GetSpecialOrderStatusAssignment(oQuote.QuotationID, NewSOID);
-
-                m_oAppObject.RemoteDataAccessSQL.SetSpecialOrderAssignment(oQuote.QuotationID, SpecialOrderAssignment);
-
-            }
 
 			System.Windows.Forms.Cursor.Current = Cursors.Default;
 		}
