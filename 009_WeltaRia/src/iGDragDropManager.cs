@@ -137,7 +137,7 @@ namespace WeltaRia
                             dstIndex = grid.Rows.Count;
 
                         // A negative index means no row lies under the pointer.
-                        if ( dstIndex >= 0 )
+                        if ( dstIndex >= 0 && dstIndex < grid.Rows.Count )
                         {
                             iGRow row = grid.Rows[dstIndex];
                             // Only rows whose Tag is set are accepted as drop targets;
