@@ -104,7 +104,7 @@ namespace DorroTo.RenderControl.DrawDXF.Autocad
                     bFlagFoundPair = true;
                     m_oStandardFlag.Value = pair.Value;
                     break;
-                case 5:
+                case 105:
                     bFlagFoundPair = true;
                     m_oEntityHandle.Value = pair.Value;
                     break;
