@@ -10,6 +10,7 @@ using System.Windows.Forms;
 using System.Text.RegularExpressions;
 using DorroTo.RenderControl.DrawDXF.Autocad;
 using System.Linq;
+using System.Globalization;
 
 namespace DorroTo.RenderControl.DrawDXF;
 
@@ -722,21 +723,21 @@ public class RenderDXF
 
                         float fDimAngle = 0;
                         if(oDXFDim.Angle.Value.Length > 0)
-                            fDimAngle = Convert.ToSingle(oDXFDim.Angle.Value);
+                            fDimAngle = Convert.ToSingle(oDXFDim.Angle.Value, CultureInfo.InvariantCulture);
 
                         // find out where the text should be
                         // find where lines 1 and 2 go
                         PointF CrossPoint = new PointF();
 
                         // get points
-                        float X1 = Convert.ToSingle(oDXFDim.X0.Value);
-                        float Y1 = Convert.ToSingle(oDXFDim.Y0.Value);
-                        float X2 = Convert.ToSingle(oDXFDim.TextPointX1.Value);
-                        float Y2 = Convert.ToSingle(oDXFDim.TextPointY1.Value);
-                        float X3 = Convert.ToSingle(oDXFDim.X3.Value);
-                        float Y3 = Convert.ToSingle(oDXFDim.Y3.Value);
-                        float X4 = Convert.ToSingle(oDXFDim.X4.Value);
-                        float Y4 = Convert.ToSingle(oDXFDim.Y4.Value);
+                        float X1 = Convert.ToSingle(oDXFDim.X0.Value, CultureInfo.InvariantCulture);
+                        float Y1 = Convert.ToSingle(oDXFDim.Y0.Value, CultureInfo.InvariantCulture);
+                        float X2 = Convert.ToSingle(oDXFDim.TextPointX1.Value, CultureInfo.InvariantCulture);
+                        float Y2 = Convert.ToSingle(oDXFDim.TextPointY1.Value, CultureInfo.InvariantCulture);
+                        float X3 = Convert.ToSingle(oDXFDim.X3.Value, CultureInfo.InvariantCulture);
+                        float Y3 = Convert.ToSingle(oDXFDim.Y3.Value, CultureInfo.InvariantCulture);
+                        float X4 = Convert.ToSingle(oDXFDim.X4.Value, CultureInfo.InvariantCulture);
+                        float Y4 = Convert.ToSingle(oDXFDim.Y4.Value, CultureInfo.InvariantCulture);
 
                         // find slopes m of the lines to the center text point
                         float M1 = 0;
@@ -801,7 +802,7 @@ public class RenderDXF
 
                         try
                         {
-                            sDisplayText = float.Parse(sDisplayText).ToString();
+                            sDisplayText = float.Parse(sDisplayText, CultureInfo.InvariantCulture).ToString();
                         }
                         catch {}
 
@@ -845,7 +846,7 @@ public class RenderDXF
                             bool Arc = false;
 
                             if(oVertex1.Bulge.Value.Length > 0)
-                                if(Convert.ToDouble(oVertex1.Bulge.Value) != 0)
+                                if(Convert.ToDouble(oVertex1.Bulge.Value, CultureInfo.InvariantCulture) != 0)
                                     Arc = true;
                             if( Arc == true)
                             {
@@ -854,11 +855,11 @@ public class RenderDXF
 
                                 // bulge x = height of the arc from chord line to the arc
                                 // bulge = tan(a/4)
-                                double x1 = double.Parse(oVertex1.X.Value);
-                                double y1 = double.Parse(oVertex1.Y.Value);
-                                double Bulge = double.Parse(oVertex1.Bulge.Value);
-                                double x2 = double.Parse(oVertex2.X.Value);
-                                double y2 = double.Parse(oVertex2.Y.Value);
+                                double x1 = double.Parse(oVertex1.X.Value, CultureInfo.InvariantCulture);
+                                double y1 = double.Parse(oVertex1.Y.Value, CultureInfo.InvariantCulture);
+                                double Bulge = double.Parse(oVertex1.Bulge.Value, CultureInfo.InvariantCulture);
+                                double x2 = double.Parse(oVertex2.X.Value, CultureInfo.InvariantCulture);
+                                double y2 = double.Parse(oVertex2.Y.Value, CultureInfo.InvariantCulture);
 
                                 // A bulge is tan(included angle/4), so the arc angle is
                                 // 4·atan(|bulge|). For example, a bulge of 1 gives 180°, a half
@@ -1044,16 +1045,16 @@ public class RenderDXF
                                         oTmpArc.LineColor = GetLayerColor(oFile, oLwPline.LayerName.Value);
 
                                     if(oLwPline.Thickness.Value.Length > 0)
-                                        oTmpArc.LineWidth = Convert.ToSingle(double.Parse(oLwPline.Thickness.Value));
+                                        oTmpArc.LineWidth = Convert.ToSingle(double.Parse(oLwPline.Thickness.Value, CultureInfo.InvariantCulture));
                                     arrLines.Add(oTmpArc);
                                 }
                             }
                             else
                             {
-                                DrawLine oTmpLine = new DrawLine(Convert.ToSingle(oVertex1.X.Value),
-                                                                Convert.ToSingle(oVertex1.Y.Value),
-                                                                Convert.ToSingle(oVertex2.X.Value),
-                                                                Convert.ToSingle(oVertex2.Y.Value));
+                                DrawLine oTmpLine = new DrawLine(Convert.ToSingle(oVertex1.X.Value, CultureInfo.InvariantCulture),
+                                                                Convert.ToSingle(oVertex1.Y.Value, CultureInfo.InvariantCulture),
+                                                                Convert.ToSingle(oVertex2.X.Value, CultureInfo.InvariantCulture),
+                                                                Convert.ToSingle(oVertex2.Y.Value, CultureInfo.InvariantCulture));
                                 oTmpLine.PolyGroup = i+1;
                                 if(oLwPline.ColorNumber.Value.Length > 0 &&
                                     oLwPline.ColorNumber.Value != "256")
@@ -1062,7 +1063,7 @@ public class RenderDXF
                                     oTmpLine.LineColor = GetLayerColor(oFile, oLwPline.LayerName.Value);
 
                                 if(oLwPline.Thickness.Value.Length > 0)
-                                    oTmpLine.LineWidth = Convert.ToSingle(double.Parse(oLwPline.Thickness.Value));
+                                    oTmpLine.LineWidth = Convert.ToSingle(double.Parse(oLwPline.Thickness.Value, CultureInfo.InvariantCulture));
 
                                 arrLines.Add(oTmpLine);
                             }
@@ -1073,10 +1074,10 @@ public class RenderDXF
                         break;
                     case EEntityTypes.Line:
                         oDXFLine = (DXFLine)oEnt;
-                        oLine = new DrawLine(Convert.ToSingle(oDXFLine.StartX.Value),
-                                            Convert.ToSingle(oDXFLine.StartY.Value),
-                                            Convert.ToSingle(oDXFLine.EndX.Value),
-                                            Convert.ToSingle(oDXFLine.EndY.Value));
+                        oLine = new DrawLine(Convert.ToSingle(oDXFLine.StartX.Value, CultureInfo.InvariantCulture),
+                                            Convert.ToSingle(oDXFLine.StartY.Value, CultureInfo.InvariantCulture),
+                                            Convert.ToSingle(oDXFLine.EndX.Value, CultureInfo.InvariantCulture),
+                                            Convert.ToSingle(oDXFLine.EndY.Value, CultureInfo.InvariantCulture));
                         if(oDXFLine.ColorNumber.Value.Length > 0 &&
                             oDXFLine.ColorNumber.Value != "256")
                             oLine.LineColor = MyUtility.ACI2Color(oDXFLine.ColorNumber.Value);
@@ -1084,25 +1085,25 @@ public class RenderDXF
                             oLine.LineColor = GetLayerColor(oFile, oDXFLine.LayerName.Value);
 
                         if(oDXFLine.Thickness.Value.Length > 0)
-                            oLine.LineWidth = Convert.ToSingle(double.Parse(oDXFLine.Thickness.Value));
+                            oLine.LineWidth = Convert.ToSingle(double.Parse(oDXFLine.Thickness.Value, CultureInfo.InvariantCulture));
                         if(oDXFLine.LineType.Value.Length > 0)
-                            oLine.LineStyle = Convert.ToInt16(double.Parse(oDXFLine.LineType.Value));
+                            oLine.LineStyle = Convert.ToInt16(double.Parse(oDXFLine.LineType.Value, CultureInfo.InvariantCulture));
 
                         AddToLayer(oLine, oDXFLine.LayerName.Value,alPrimes);
                         break;
                     case EEntityTypes.Arc:
                         oDXFArc = (DXFArc)oEnt;
-                        float oStartAngle = Convert.ToSingle(oDXFArc.StartAngle.Value);
-                        float oEndAngle = Convert.ToSingle(oDXFArc.EndAngle.Value);
+                        float oStartAngle = Convert.ToSingle(oDXFArc.StartAngle.Value, CultureInfo.InvariantCulture);
+                        float oEndAngle = Convert.ToSingle(oDXFArc.EndAngle.Value, CultureInfo.InvariantCulture);
 
                         // DXF arcs run counter-clockwise from start to end. The end is moved past
                         // the start so the sweep is positive; for example, 350→10 becomes 350→370.
                         while(oEndAngle < oStartAngle)
                             oEndAngle += 360;
 
-                        oArc = new DrawArc(Convert.ToSingle(oDXFArc.CenterX.Value),
-                                            Convert.ToSingle(oDXFArc.CenterY.Value),
-                                            Convert.ToSingle(oDXFArc.Radius.Value),
+                        oArc = new DrawArc(Convert.ToSingle(oDXFArc.CenterX.Value, CultureInfo.InvariantCulture),
+                                            Convert.ToSingle(oDXFArc.CenterY.Value, CultureInfo.InvariantCulture),
+                                            Convert.ToSingle(oDXFArc.Radius.Value, CultureInfo.InvariantCulture),
                                             oStartAngle,
                                             oEndAngle);
 
@@ -1113,17 +1114,17 @@ public class RenderDXF
                             oArc.LineColor = GetLayerColor(oFile, oDXFArc.LayerName.Value);
 
                         if(oDXFArc.Thickness.Value.Length > 0)
-                            oArc.LineWidth = Convert.ToSingle(double.Parse(oDXFArc.Thickness.Value));
+                            oArc.LineWidth = Convert.ToSingle(double.Parse(oDXFArc.Thickness.Value, CultureInfo.InvariantCulture));
                         if(oDXFArc.LineType.Value.Length > 0)
-                            oArc.LineStyle = Convert.ToInt16(double.Parse(oDXFArc.LineType.Value));
+                            oArc.LineStyle = Convert.ToInt16(double.Parse(oDXFArc.LineType.Value, CultureInfo.InvariantCulture));
 
                         AddToLayer(oArc, oDXFArc.LayerName.Value, alPrimes);
                         break;
                     case EEntityTypes.Circle:
                         oDXFCircle = (DXFCircle)oEnt;
-                        oArc = new DrawArc(Convert.ToSingle(oDXFCircle.CenterX.Value),
-                                            Convert.ToSingle(oDXFCircle.CenterY.Value),
-                                            Convert.ToSingle(oDXFCircle.Radius.Value),
+                        oArc = new DrawArc(Convert.ToSingle(oDXFCircle.CenterX.Value, CultureInfo.InvariantCulture),
+                                            Convert.ToSingle(oDXFCircle.CenterY.Value, CultureInfo.InvariantCulture),
+                                            Convert.ToSingle(oDXFCircle.Radius.Value, CultureInfo.InvariantCulture),
                                             Convert.ToSingle(0),
                                             Convert.ToSingle(0+359.9999));
 
@@ -1134,9 +1135,9 @@ public class RenderDXF
                             oArc.LineColor = GetLayerColor(oFile, oDXFCircle.LayerName.Value);
 
                         if(oDXFCircle.Thickness.Value.Length > 0)
-                            oArc.LineWidth = Convert.ToSingle(double.Parse(oDXFCircle.Thickness.Value));
+                            oArc.LineWidth = Convert.ToSingle(double.Parse(oDXFCircle.Thickness.Value, CultureInfo.InvariantCulture));
                         if(oDXFCircle.LineType.Value.Length > 0)
-                            oArc.LineStyle = Convert.ToInt16(double.Parse(oDXFCircle.LineType.Value));
+                            oArc.LineStyle = Convert.ToInt16(double.Parse(oDXFCircle.LineType.Value, CultureInfo.InvariantCulture));
 
                         AddToLayer(oArc, oDXFCircle.LayerName.Value, alPrimes);
                         break;
@@ -1146,20 +1147,20 @@ public class RenderDXF
                         oText = new DrawText();
                         oText.Face = new FontFamily(System.Drawing.Text.GenericFontFamilies.Monospace).ToString();
                         oText.Style = (int)FontStyle.Regular;
-                        oText.X1 = Convert.ToSingle(oDXFText.X.Value);
-                        oText.Y1 = Convert.ToSingle(oDXFText.Y.Value);
+                        oText.X1 = Convert.ToSingle(oDXFText.X.Value, CultureInfo.InvariantCulture);
+                        oText.Y1 = Convert.ToSingle(oDXFText.Y.Value, CultureInfo.InvariantCulture);
                         oText.TextToDraw = oDXFText.Text.Value;
 
                         if(oDXFText.Angle.Value.Length > 0)
                         {
                             // the text is angled
-                            oText.Angle = (360 - Convert.ToInt32(double.Parse(oDXFText.Angle.Value)));
+                            oText.Angle = (360 - Convert.ToInt32(double.Parse(oDXFText.Angle.Value, CultureInfo.InvariantCulture)));
                             oText.RotateAtCorner = true;
                         }
 
                         if(oDXFText.Height.Value.Length > 0)
                         {
-                            oText.Size = Convert.ToSingle(oDXFText.Height.Value);
+                            oText.Size = Convert.ToSingle(oDXFText.Height.Value, CultureInfo.InvariantCulture);
                             oText.ScaleSize = true;
                         }
 
@@ -1185,7 +1186,7 @@ public class RenderDXF
                                 var vertex1 = oDXFHatch.Vertices[vertexCount];
                                 var vertex2 = vertexCount == oDXFHatch.Vertices.Count - 1 ? oDXFHatch.Vertices[0] : oDXFHatch.Vertices[vertexCount + 1];
 
-                                oHatch.AddLine(float.Parse(vertex1.X.Value), float.Parse(vertex1.Y.Value), float.Parse(vertex2.X.Value), float.Parse(vertex2.Y.Value));
+                                oHatch.AddLine(float.Parse(vertex1.X.Value, CultureInfo.InvariantCulture), float.Parse(vertex1.Y.Value, CultureInfo.InvariantCulture), float.Parse(vertex2.X.Value, CultureInfo.InvariantCulture), float.Parse(vertex2.Y.Value, CultureInfo.InvariantCulture));
                             }
 
                             oHatch.Fill = GetLayerColor(oFile, oDXFHatch.LayerName.Value);
@@ -1210,7 +1211,7 @@ public class RenderDXF
 
                                             if(oDXFHatch.Scale.Value.Length > 0)
                                             {
-                                                ((DrawLine) hatchDrawItem).LineWidth = float.Parse(oDXFHatch.Scale.Value);
+                                                ((DrawLine) hatchDrawItem).LineWidth = float.Parse(oDXFHatch.Scale.Value, CultureInfo.InvariantCulture);
                                             }
                                         }
                                         else if(hatchDrawItem is DrawRegion)
@@ -1233,9 +1234,9 @@ public class RenderDXF
                         oHatch = new DrawRegion();
                         // Only the first three corners of the solid are used, so it is drawn as a
                         // triangle.
-                        oHatch.AddLine(float.Parse(oDXFSolid.X1.Value), float.Parse(oDXFSolid.Y1.Value), float.Parse(oDXFSolid.X2.Value), float.Parse(oDXFSolid.Y2.Value));
-                        oHatch.AddLine(float.Parse(oDXFSolid.X2.Value), float.Parse(oDXFSolid.Y2.Value), float.Parse(oDXFSolid.X3.Value), float.Parse(oDXFSolid.Y3.Value));
-                        oHatch.AddLine(float.Parse(oDXFSolid.X3.Value), float.Parse(oDXFSolid.Y3.Value), float.Parse(oDXFSolid.X1.Value), float.Parse(oDXFSolid.Y1.Value));
+                        oHatch.AddLine(float.Parse(oDXFSolid.X1.Value, CultureInfo.InvariantCulture), float.Parse(oDXFSolid.Y1.Value, CultureInfo.InvariantCulture), float.Parse(oDXFSolid.X2.Value, CultureInfo.InvariantCulture), float.Parse(oDXFSolid.Y2.Value, CultureInfo.InvariantCulture));
+                        oHatch.AddLine(float.Parse(oDXFSolid.X2.Value, CultureInfo.InvariantCulture), float.Parse(oDXFSolid.Y2.Value, CultureInfo.InvariantCulture), float.Parse(oDXFSolid.X3.Value, CultureInfo.InvariantCulture), float.Parse(oDXFSolid.Y3.Value, CultureInfo.InvariantCulture));
+                        oHatch.AddLine(float.Parse(oDXFSolid.X3.Value, CultureInfo.InvariantCulture), float.Parse(oDXFSolid.Y3.Value, CultureInfo.InvariantCulture), float.Parse(oDXFSolid.X1.Value, CultureInfo.InvariantCulture), float.Parse(oDXFSolid.Y1.Value, CultureInfo.InvariantCulture));
                         oHatch.Fill = GetLayerColor(oFile, oDXFSolid.LayerName.Value);
 
                         AddToLayer(oHatch, oDXFSolid.LayerName.Value, alPrimes);
@@ -1615,22 +1616,22 @@ public class RenderDXF
             // spans the edge's y range.
             if(double.IsNaN(Math.Tan(angle*(Math.PI/180))))
             {
-                intersection = GetLineIntersection(new PointF(float.Parse(vertex1.X.Value), float.Parse(vertex1.Y.Value)), new PointF(float.Parse(vertex2.X.Value), float.Parse(vertex2.Y.Value)),
-                                                    new PointF(originPoint.X, Math.Min(float.Parse(vertex1.Y.Value), float.Parse(vertex2.Y.Value))), new PointF(originPoint.X, Math.Max(float.Parse(vertex1.Y.Value), float.Parse(vertex2.Y.Value))));
+                intersection = GetLineIntersection(new PointF(float.Parse(vertex1.X.Value, CultureInfo.InvariantCulture), float.Parse(vertex1.Y.Value, CultureInfo.InvariantCulture)), new PointF(float.Parse(vertex2.X.Value, CultureInfo.InvariantCulture), float.Parse(vertex2.Y.Value, CultureInfo.InvariantCulture)),
+                                                    new PointF(originPoint.X, Math.Min(float.Parse(vertex1.Y.Value, CultureInfo.InvariantCulture), float.Parse(vertex2.Y.Value, CultureInfo.InvariantCulture))), new PointF(originPoint.X, Math.Max(float.Parse(vertex1.Y.Value, CultureInfo.InvariantCulture), float.Parse(vertex2.Y.Value, CultureInfo.InvariantCulture))));
             }
             else
             {
                 // The pattern line is turned into a finite segment from the origin to the edge's
                 // first vertex x. If that misses, it is tried again out to the second vertex x, so
                 // crossings on either side of the origin are found.
-                intersection = GetLineIntersection(new PointF(float.Parse(vertex1.X.Value), float.Parse(vertex1.Y.Value)), new PointF(float.Parse(vertex2.X.Value), float.Parse(vertex2.Y.Value)),
-                                                    new PointF(originPoint.X, originPoint.Y), new PointF(float.Parse(vertex1.X.Value), originPoint.Y + ((float)Math.Tan(angle*(Math.PI/180))*(float.Parse(vertex1.X.Value) - originPoint.X))));
+                intersection = GetLineIntersection(new PointF(float.Parse(vertex1.X.Value, CultureInfo.InvariantCulture), float.Parse(vertex1.Y.Value, CultureInfo.InvariantCulture)), new PointF(float.Parse(vertex2.X.Value, CultureInfo.InvariantCulture), float.Parse(vertex2.Y.Value, CultureInfo.InvariantCulture)),
+                                                    new PointF(originPoint.X, originPoint.Y), new PointF(float.Parse(vertex1.X.Value, CultureInfo.InvariantCulture), originPoint.Y + ((float)Math.Tan(angle*(Math.PI/180))*(float.Parse(vertex1.X.Value, CultureInfo.InvariantCulture) - originPoint.X))));
                 if(intersection.X.Equals(float.NaN))
                 {
                     if(intersection.Y.Equals(float.NaN))
                     {
-                        intersection = GetLineIntersection(new PointF(float.Parse(vertex1.X.Value), float.Parse(vertex1.Y.Value)), new PointF(float.Parse(vertex2.X.Value), float.Parse(vertex2.Y.Value)),
-                                                            new PointF(originPoint.X, originPoint.Y), new PointF(float.Parse(vertex2.X.Value), originPoint.Y + ((float)Math.Tan(angle*(Math.PI/180))*(float.Parse(vertex2.X.Value) - originPoint.X))));
+                        intersection = GetLineIntersection(new PointF(float.Parse(vertex1.X.Value, CultureInfo.InvariantCulture), float.Parse(vertex1.Y.Value, CultureInfo.InvariantCulture)), new PointF(float.Parse(vertex2.X.Value, CultureInfo.InvariantCulture), float.Parse(vertex2.Y.Value, CultureInfo.InvariantCulture)),
+                                                            new PointF(originPoint.X, originPoint.Y), new PointF(float.Parse(vertex2.X.Value, CultureInfo.InvariantCulture), originPoint.Y + ((float)Math.Tan(angle*(Math.PI/180))*(float.Parse(vertex2.X.Value, CultureInfo.InvariantCulture) - originPoint.X))));
                     }
                 }
             }

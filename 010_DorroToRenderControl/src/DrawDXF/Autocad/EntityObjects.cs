@@ -1351,35 +1351,35 @@ namespace DorroTo.RenderControl.DrawDXF.Autocad
                         m_oCurrentPatternLine = new DXFPatternLine();
                         PatternLines.Add(m_oCurrentPatternLine);
                         bRet = true;
-                        // float.Parse uses the current culture and throws on text it can't parse.
-                        // A file written with '.' decimals can fail on a machine that uses ',' as
-                        // the decimal separator.
-                        m_oCurrentPatternLine.LineAngle = float.Parse(pair.Value);
+                        // float.Parse uses the invariant culture and throws on text it can't parse.
+                        // A file written with '.' decimals reads the same whatever decimal
+                        // separator the machine uses.
+                        m_oCurrentPatternLine.LineAngle = float.Parse(pair.Value, System.Globalization.CultureInfo.InvariantCulture);
                         break;
 
                     // This needs an earlier 53. If a 43 to 49 comes before any 53,
                     // m_oCurrentPatternLine is null and the assignment throws.
                     case 43:
                         bRet = true;
-                        m_oCurrentPatternLine.BasePointX = float.Parse(pair.Value);
+                        m_oCurrentPatternLine.BasePointX = float.Parse(pair.Value, System.Globalization.CultureInfo.InvariantCulture);
                         break;
                     case 44:
                         bRet = true;
-                        m_oCurrentPatternLine.BasePointY = float.Parse(pair.Value);
+                        m_oCurrentPatternLine.BasePointY = float.Parse(pair.Value, System.Globalization.CultureInfo.InvariantCulture);
                         break;
                     case 45:
                         bRet = true;
-                        m_oCurrentPatternLine.LineOffsetX = float.Parse(pair.Value);
+                        m_oCurrentPatternLine.LineOffsetX = float.Parse(pair.Value, System.Globalization.CultureInfo.InvariantCulture);
                         break;
                     case 46:
                         bRet = true;
-                        m_oCurrentPatternLine.LineOffsetY = float.Parse(pair.Value);
+                        m_oCurrentPatternLine.LineOffsetY = float.Parse(pair.Value, System.Globalization.CultureInfo.InvariantCulture);
                         break;
                     case 49:
                         bRet = true;
                         // Each 49 adds one dash length, so the list keeps the order of the file.
                         // The list is never cleared, so it only grows within a pattern line.
-                        m_oCurrentPatternLine.DashLengths.Add(float.Parse(pair.Value));
+                        m_oCurrentPatternLine.DashLengths.Add(float.Parse(pair.Value, System.Globalization.CultureInfo.InvariantCulture));
                         break;
 
 
