@@ -671,7 +671,7 @@ public class RenderDXF
                     bool isNew = true;
                     foreach(LayerContainer oLayerCon in alPrimes)
                     {
-                        if(oLayerCon.sLayerName.EndsWith(sLayer))
+                        if(oLayerCon.sLayerName.Equals(sLayer))
                             isNew = false;
                     }
 
