@@ -148,7 +148,7 @@ namespace DorroTo.RenderControl
             if (format != PixelFormat.Undefined)
             {
                 bmp = new Bitmap(width, height, format);
-                BitmapData bmpData = bmp.LockBits(new Rectangle(0, 0, width, height), ImageLockMode.ReadOnly, format);
+                BitmapData bmpData = bmp.LockBits(new Rectangle(0, 0, width, height), ImageLockMode.WriteOnly, format);
                 // The array must hold at least Stride times Height bytes for this size and format.
                 // That holds when width, height and format match the bitmap the bytes came from.
                 Marshal.Copy(bytes, 0, bmpData.Scan0, bmpData.Stride * bmpData.Height);
