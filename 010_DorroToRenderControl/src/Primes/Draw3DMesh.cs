@@ -805,7 +805,7 @@ namespace DorroTo.RenderControl.Primes
         {
             // Every position needs a normal at the same index; a mesh with mismatched counts is
             // skipped, not drawn.
-            if (prime.Positions.Count != prime.Normals.Count)
+            if (prime.Positions == null || prime.Normals == null || prime.TriangleIndices == null || prime.Positions.Count != prime.Normals.Count)
                 return null;
 
             // Colour texturing applies only when no image filename is set. If both an image and a
