@@ -1105,11 +1105,12 @@ namespace DorroTo.RenderControl.Primes
                 theEAngle = iSwap;
             }
 
-            // The numbers go through ToString() without an invariant culture. A culture that uses
-            // a comma as the decimal mark would write commas into the DXF text.
-            sb.Append(" 10\n" + this.xCenter.ToString() + "\n 20\n"
-                + this.yCenter.ToString() + "\n 40\n" + theRadius.ToString() + "\n 50\n"
-                + theSAngle.ToString() + "\n 51\n" + theEAngle.ToString() + "\n"
+            // The numbers go through ToString() with the invariant culture, so the DXF text always
+            // uses a period as the decimal mark.
+            IFormatProvider dxfCulture = System.Globalization.CultureInfo.InvariantCulture;
+            sb.Append(" 10\n" + this.xCenter.ToString(dxfCulture) + "\n 20\n"
+                + this.yCenter.ToString(dxfCulture) + "\n 40\n" + theRadius.ToString(dxfCulture) + "\n 50\n"
+                + theSAngle.ToString(dxfCulture) + "\n 51\n" + theEAngle.ToString(dxfCulture) + "\n"
             );
         }
 
