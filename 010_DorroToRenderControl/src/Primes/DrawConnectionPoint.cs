@@ -228,8 +228,8 @@ namespace DorroTo.RenderControl.Primes
 			s = (string)o;
 			o = info.GetValue("linecolor", typeof(Color));
 			linecolor = (Color)o;
-			o = info.GetValue("brushcolor", typeof(Brush));
-			brushcolor = (Brush)o;
+			o = info.GetValue("brushcolor", typeof(Color));
+			brushcolor = new SolidBrush((Color)o);
 		}
 
 		public void GetObjectData( SerializationInfo info, StreamingContext context )
@@ -245,9 +245,10 @@ namespace DorroTo.RenderControl.Primes
 			info.AddValue("fEndPoint", fEndPoint);
 			info.AddValue("s", s);
 			info.AddValue("linecolor", linecolor);
-			// The brush object itself is stored, so it is serialized with the rest of the object
-			// graph.
-			info.AddValue("brushcolor", brushcolor);
+			// The brush is stored as its color; a brush that is not a solid brush is stored as the
+			// default blue.
+			SolidBrush solid = brushcolor as SolidBrush;
+			info.AddValue("brushcolor", solid != null ? solid.Color : Color.Blue);
 		}
 
 		#endregion
