@@ -565,16 +565,17 @@ namespace DorroTo.RenderControl.Primes
 			sb.Append("  2" + "\n" + m_sBlockHandle + "\n");
 
 			float xOffset,yOffset;
+			System.IFormatProvider fmtProv = System.Globalization.CultureInfo.InvariantCulture;
 			// This is the midpoint, written as the text position; the definition point (code 10)
 			// is the second end.
 			xOffset = m_x2-(m_x2-m_x1)/(float)2;
 			yOffset = m_y2-(m_y2-m_y1)/(float)2;
 
-			sb.Append(" " + 10.ToString() + "\n" + m_x2.ToString() + "\n"); 
-			sb.Append(" " + 20.ToString() + "\n" + m_y2.ToString() + "\n");
+			sb.Append(" " + 10.ToString() + "\n" + m_x2.ToString(fmtProv) + "\n"); 
+			sb.Append(" " + 20.ToString() + "\n" + m_y2.ToString(fmtProv) + "\n");
 			sb.Append(" " + 30.ToString() + "\n" + "0.0" + "\n");
-			sb.Append(" " + 11.ToString() + "\n" + xOffset.ToString() + "\n"); 
-			sb.Append(" " + 21.ToString() + "\n" + yOffset.ToString() + "\n");
+			sb.Append(" " + 11.ToString() + "\n" + xOffset.ToString(fmtProv) + "\n"); 
+			sb.Append(" " + 21.ToString() + "\n" + yOffset.ToString(fmtProv) + "\n");
 			sb.Append(" " + 31.ToString() + "\n" + "0.0" + "\n");
 			sb.Append(" " + 70.ToString() + "\n" + 0.ToString() + "\n");
 
@@ -595,14 +596,14 @@ namespace DorroTo.RenderControl.Primes
 			// screen-flipped.
 			angle = PrimeHelper.ConvertRadiansToDegrees(Math.Atan2(m_y2 - m_y1, m_x2 - m_x1));
 
-			sb.Append(50.ToString() + "\n" + angle.ToString() + "\n");
+			sb.Append(50.ToString() + "\n" + angle.ToString(fmtProv) + "\n");
 
 			sb.Append("100" + "\n" + "AcDbAlignedDimension" + "\n");
-			sb.Append(13.ToString() + "\n" + m_x1.ToString() + "\n"); 
-			sb.Append(23.ToString() + "\n" + m_y1.ToString() + "\n");
+			sb.Append(13.ToString() + "\n" + m_x1.ToString(fmtProv) + "\n"); 
+			sb.Append(23.ToString() + "\n" + m_y1.ToString(fmtProv) + "\n");
 			sb.Append(33.ToString() + "\n" + "0.0" + "\n");
-			sb.Append(14.ToString() + "\n" + m_x2.ToString() + "\n"); 
-			sb.Append(24.ToString() + "\n" + m_y2.ToString() + "\n");
+			sb.Append(14.ToString() + "\n" + m_x2.ToString(fmtProv) + "\n"); 
+			sb.Append(24.ToString() + "\n" + m_y2.ToString(fmtProv) + "\n");
 			sb.Append(34.ToString() + "\n" + "0.0" + "\n");		}
 
 
