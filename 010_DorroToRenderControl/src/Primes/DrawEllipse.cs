@@ -300,15 +300,14 @@ namespace DorroTo.RenderControl.Primes
 			// height the else branch is used and R is 1.
 			if(this.width > this.height)
 			{
-				// Only one of M or N holds a half-axis length here; the other holds a centre
-				// coordinate.
+				// Only one of M or N holds a half-axis length here; the other is zero.
 				M=this.width/2;	
-				N=yLoc;			
+				N=0;			
 				R=height/width;
 			}
 			else
 			{
-				M=xLoc;
+				M=0;
 				N=this.height/2;
 				R=width/height;
 			}
@@ -321,9 +320,10 @@ namespace DorroTo.RenderControl.Primes
 
 			sb.Append(sTemp);
 
-			// Numbers are written with the current culture's ToString, so a culture that uses a
-			// comma as its decimal separator puts commas into the DXF text.
-			sb.Append("10" + "\n" + xLoc.ToString() + "\n20\n" + yLoc.ToString() + "\n11\n" + M.ToString() + "\n21\n" + N.ToString() + "\n40\n" + R.ToString() + "\n");
+			// Numbers are written with the invariant culture, so the DXF text always uses a
+			// period as its decimal separator.
+			System.IFormatProvider dxfFormat=System.Globalization.CultureInfo.InvariantCulture;
+			sb.Append("10" + "\n" + xLoc.ToString(dxfFormat) + "\n20\n" + yLoc.ToString(dxfFormat) + "\n11\n" + M.ToString(dxfFormat) + "\n21\n" + N.ToString(dxfFormat) + "\n40\n" + R.ToString(dxfFormat) + "\n");
 		}
 		public override bool DrawThisPrimeGraphics(Graphics graph,RenderParams oRP, bool fHot)
 		{
