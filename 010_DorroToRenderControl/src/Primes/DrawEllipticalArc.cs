@@ -44,7 +44,7 @@ namespace DorroTo.RenderControl.Primes {
         private Color cLineColor;
         private short sLineStyle;
 
-        private GraphicsPath oGP;
+        private GraphicsPath oGP = new GraphicsPath();
 
         #endregion
 
@@ -165,9 +165,9 @@ namespace DorroTo.RenderControl.Primes {
             #region Load this element
 
             ReadBaseSerialization(reader);
-            X = reader.ReadSingle();
-            Y = reader.ReadSingle();
-            rRectangle = new RectangleF(0, 0, reader.ReadSingle(), reader.ReadSingle());
+            float fX = reader.ReadSingle();
+            float fY = reader.ReadSingle();
+            rRectangle = new RectangleF(fX, fY, reader.ReadSingle(), reader.ReadSingle());
             RotateAngle = reader.ReadSingle();
             StartAngle = reader.ReadSingle();
             SweepAngle = reader.ReadSingle();
