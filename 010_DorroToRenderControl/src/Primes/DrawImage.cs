@@ -111,8 +111,20 @@ namespace DorroTo.RenderControl.Primes
         private DrawImage(SerializationInfo info, StreamingContext c)
             : base(info, c)
         {
-            // Only the file name is restored here. The position and size are left at 0.
+            // The file name, position and size are restored here; data written without the
+            // position and size leaves them at 0.
             m_sFilename = (string)info.GetValue("FileName", typeof(string));
+            try
+            {
+                fP1x = info.GetSingle("X1");
+                fP1y = info.GetSingle("Y1");
+                fWidth = info.GetSingle("Width");
+                fHeight = info.GetSingle("Height");
+            }
+            catch
+            {
+                // do nothing
+            }
         }
         // ===========================================================================
         #endregion Constructors/Destructor
@@ -151,14 +163,18 @@ namespace DorroTo.RenderControl.Primes
         // ===========================================================================
         public void GetObjectData(SerializationInfo info, StreamingContext context)
         {
+            info.AddValue("DrawOrder", this.DrawOrder);
             info.AddValue("FileName", this.m_sFilename);
+            info.AddValue("X1", fP1x);
+            info.AddValue("Y1", fP1y);
+            info.AddValue("Width", fWidth);
+            info.AddValue("Height", fHeight);
         }
 
         public override RectangleF GetThisPrimeRect()
         {
-            // The bounds always start at 0,0 rather than at fP1x and fP1y, so the drawn image
-            // ignores the stored position.
-            return new RectangleF(0, 0, fWidth, fHeight);
+            // The bounds start at fP1x and fP1y, so the drawn image uses the stored position.
+            return new RectangleF(fP1x, fP1y, fWidth, fHeight);
         }
 
         public override void DrawThisPrimeDXF(ref StringBuilder sb, string LayerName)
@@ -381,10 +397,10 @@ namespace DorroTo.RenderControl.Primes
             string sFormat = "G9";
             System.IFormatProvider provider = System.Globalization.CultureInfo.InvariantCulture;
 
-            // Unlike DrawRectangle, this method does not call base.GetSerialization, even though
-            // LoadSerialization reads base data.
             myXmlTextWriter.WriteStartElement("DrawImage");
             myXmlTextWriter.WriteAttributeString("version", "1");
+
+            base.GetSerialization(myXmlTextWriter);
 
             myXmlTextWriter.WriteStartElement("filename");
             myXmlTextWriter.WriteAttributeString("value", m_sFilename);
