@@ -105,8 +105,8 @@ namespace DorroTo.RenderControl.Primes
 	
 		protected override void LoadBinarySerialization(SerializationReader reader, bool CalledFromParent)
 		{
-			// Versions 1 and 2 both fall through to the same field reads below, so every field
-			// after linestyle is read even for version 1 data.
+			// Versions 1 and 2 share the reads up to linestyle; the fields after it are read only
+			// for version 2 data.
 			short iVersion	= reader.ReadOptimizedInt16();
 
 			if (iVersion < m_iBinarySerializeVersion && iVersion > 0)
@@ -125,11 +125,16 @@ namespace DorroTo.RenderControl.Primes
 			// read the older color layout.
 			this.linecolor	= MyUtility.LoadColorSerialization(reader, iVersion, this.linecolor);
 			this.linestyle	= reader.ReadInt16();
-			this.length		= reader.ReadDouble();
-			this.group		= reader.ReadInt32();
-			this.polyGroup	= reader.ReadInt32();
-			this.id			= reader.ReadGuid();
-			this.KeepColorWhenSelected = reader.ReadBoolean();
+			if (iVersion >= 2)
+			{
+				this.length		= reader.ReadDouble();
+				this.group		= reader.ReadInt32();
+				this.polyGroup	= reader.ReadInt32();
+				this.id			= reader.ReadGuid();
+				this.KeepColorWhenSelected = reader.ReadBoolean();
+			}
+			else
+				this.length		= this.CalculateLength();
 			// A reader created for this item alone is closed here; when a parent drives the load
 			// it keeps the reader open for the following items.
 			if (!CalledFromParent)
@@ -462,12 +467,11 @@ namespace DorroTo.RenderControl.Primes
 			}
 			s += "100\nAcDbLine\n";
 			sb.Append(s);
-			// Coordinates use the current culture's ToString, unlike the XML output which uses the
-			// invariant culture.
-			sb.Append(" 10\n" + this.p1x.ToString() + 
-				"\n 20\n" + this.p1y.ToString() + 
-				"\n 11\n" + this.p2x.ToString() +
-				"\n 21\n" + this.p2y.ToString() + "\n");
+			// Coordinates use the invariant culture, like the XML output.
+			sb.Append(" 10\n" + this.p1x.ToString(CultureInfo.InvariantCulture) + 
+				"\n 20\n" + this.p1y.ToString(CultureInfo.InvariantCulture) + 
+				"\n 11\n" + this.p2x.ToString(CultureInfo.InvariantCulture) +
+				"\n 21\n" + this.p2y.ToString(CultureInfo.InvariantCulture) + "\n");
 		}
 		public override bool DrawThisPrimeGraphics(Graphics graph, RenderParams oRP, bool fHot)
 		{

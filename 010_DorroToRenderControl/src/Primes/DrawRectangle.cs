@@ -488,22 +488,23 @@ namespace DorroTo.RenderControl.Primes
 
             sb.Append(sHeader);
             // Four separate LINE entities are written here: top, left, bottom and right. Each
-            // entity repeats the header. Numbers use the current culture's ToString, so a
-            // comma-decimal culture writes commas into the DXF text.
-            sb.Append("10\n" + left.ToString() + "\n" + "20\n" + top.ToString() + "\n" +
-                      "11\n" + right.ToString() + "\n" + "21\n" + top.ToString() + "\n");
+            // entity repeats the header. Numbers use the invariant culture, so the DXF text
+            // always has a period as the decimal mark.
+            System.IFormatProvider dxfCulture = System.Globalization.CultureInfo.InvariantCulture;
+            sb.Append("10\n" + left.ToString(dxfCulture) + "\n" + "20\n" + top.ToString(dxfCulture) + "\n" +
+                      "11\n" + right.ToString(dxfCulture) + "\n" + "21\n" + top.ToString(dxfCulture) + "\n");
 
             sb.Append(sHeader);
-            sb.Append("10\n" + left.ToString() + "\n" + "20\n" + top.ToString() + "\n" +
-                      "11\n" + left.ToString() + "\n" + "21\n" + bottom.ToString() + "\n");
+            sb.Append("10\n" + left.ToString(dxfCulture) + "\n" + "20\n" + top.ToString(dxfCulture) + "\n" +
+                      "11\n" + left.ToString(dxfCulture) + "\n" + "21\n" + bottom.ToString(dxfCulture) + "\n");
 
             sb.Append(sHeader);
-            sb.Append("10\n" + left.ToString() + "\n" + "20\n" + bottom.ToString() + "\n" +
-                      "11\n" + right.ToString() + "\n" + "21\n" + bottom.ToString() + "\n");
+            sb.Append("10\n" + left.ToString(dxfCulture) + "\n" + "20\n" + bottom.ToString(dxfCulture) + "\n" +
+                      "11\n" + right.ToString(dxfCulture) + "\n" + "21\n" + bottom.ToString(dxfCulture) + "\n");
 
             sb.Append(sHeader);
-            sb.Append("10\n" + right.ToString() + "\n" + "20\n" + top.ToString() + "\n" +
-                      "11\n" + right.ToString() + "\n" + "21\n" + bottom.ToString() + "\n");
+            sb.Append("10\n" + right.ToString(dxfCulture) + "\n" + "20\n" + top.ToString(dxfCulture) + "\n" +
+                      "11\n" + right.ToString(dxfCulture) + "\n" + "21\n" + bottom.ToString(dxfCulture) + "\n");
         }
 
 
