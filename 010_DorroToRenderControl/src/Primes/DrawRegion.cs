@@ -839,7 +839,8 @@ namespace DorroTo.RenderControl.Primes
       public string GetHashString()
       {
         return $"{m_sFilename};{m_sRelativePath};{m_bShowImage};{m_bTileImage};{m_UseColorShading};" +
-          $"{m_WrapMode};{m_fOpacity};{m_fTileWidth};{m_fTileHeight};{ColorShading.ToArgb()};{(int)m_rotateFlipType}";
+          $"{m_WrapMode};{m_fOpacity};{m_fTileWidth};{m_fTileHeight};{ColorShading.ToArgb()};{(int)m_rotateFlipType};" +
+          $"{PrimeHelper.ConvertMatrixToString(m_colorMatrix)}";
       }
 
       public void GetSerialization(XmlWriter myXmlTextWriter)
@@ -1582,6 +1583,26 @@ namespace DorroTo.RenderControl.Primes
       {
         this.LineColor = Color.White;
       }
+
+      try
+      {
+        oValue = info.GetValue("AppliedImage", typeof(Image));
+        AppliedImage = (Image)oValue;
+      }
+      catch
+      {
+        this.AppliedImage = null;
+      }
+
+      try
+      {
+        oValue = info.GetValue("SerializeAppliedImage", typeof(bool));
+        SerializeAppliedImage = (bool)oValue;
+      }
+      catch
+      {
+        this.SerializeAppliedImage = true;
+      }
     }
 
     public void GetObjectData(SerializationInfo info, StreamingContext context)
@@ -1858,7 +1879,7 @@ namespace DorroTo.RenderControl.Primes
         t += " 62\n" + MyUtility.Color2ACI(this.LineColor) + "\n";
       sb.Append(t);
       // Group codes 10/20 hold the start point and 11/21 the end point.
-      sb.Append("10\n" + oRL.X1.ToString() + "\n20\n" + oRL.Y1.ToString() + "\n" + "11\n" + oRL.X2.ToString() + "\n21\n" + oRL.Y2.ToString() + "\n");
+      sb.Append("10\n" + oRL.X1.ToString(System.Globalization.CultureInfo.InvariantCulture) + "\n20\n" + oRL.Y1.ToString(System.Globalization.CultureInfo.InvariantCulture) + "\n" + "11\n" + oRL.X2.ToString(System.Globalization.CultureInfo.InvariantCulture) + "\n21\n" + oRL.Y2.ToString(System.Globalization.CultureInfo.InvariantCulture) + "\n");
     }
 
     protected virtual void AddArcDxf(ref System.Text.StringBuilder sb, RegionArc oRA, string LayerName)
@@ -1884,7 +1905,7 @@ namespace DorroTo.RenderControl.Primes
         dStart = dEnd;
         dEnd = d;
       }
-      sb.Append("10\n" + oRA.CenterX.ToString() + "\n20\n" + oRA.CenterY.ToString() + "\n40\n" + oRA.Radius.ToString() + "\n50\n" + dStart.ToString() + "\n51\n" + dEnd.ToString() + "\n");
+      sb.Append("10\n" + oRA.CenterX.ToString(System.Globalization.CultureInfo.InvariantCulture) + "\n20\n" + oRA.CenterY.ToString(System.Globalization.CultureInfo.InvariantCulture) + "\n40\n" + oRA.Radius.ToString(System.Globalization.CultureInfo.InvariantCulture) + "\n50\n" + dStart.ToString(System.Globalization.CultureInfo.InvariantCulture) + "\n51\n" + dEnd.ToString(System.Globalization.CultureInfo.InvariantCulture) + "\n");
     }
 
     protected virtual void AddTextDxf(ref System.Text.StringBuilder sb, RegionText oRT, string LayerName)
@@ -1902,7 +1923,7 @@ namespace DorroTo.RenderControl.Primes
       sb.Append(t);
       float xTemp = oRectF.X;
       float yTemp = oRectF.Y;
-      sb.Append("10\n" + xTemp.ToString() + "\n20\n" + yTemp.ToString() + "\n40\n " + sz.ToString() + "\n1\n" + oRT.TextToDraw + "\n");
+      sb.Append("10\n" + xTemp.ToString(System.Globalization.CultureInfo.InvariantCulture) + "\n20\n" + yTemp.ToString(System.Globalization.CultureInfo.InvariantCulture) + "\n40\n " + sz.ToString(System.Globalization.CultureInfo.InvariantCulture) + "\n1\n" + oRT.TextToDraw + "\n");
     }
 
     /// <summary>
@@ -2289,8 +2310,8 @@ namespace DorroTo.RenderControl.Primes
           RegionItem item3 = (RegionItem)this.oAL[j];
           if (item3.eType == RegionType.Text)
           {
-            // pathText is not cleared between items, so each FillPath fills every text added to it
-            // so far.
+            // pathText is cleared before each item, so each FillPath fills only the current text.
+            pathText.Reset();
             AssembleAndAddText(pathText, oRP, (RegionText)item3.oItem, regionBounds);
             if( ((RegionText)item3.oItem).ShowText )
             {
