@@ -147,8 +147,9 @@ namespace DorroTo.RenderControl.Primes
             DrawText item = new DrawText(X1, Y1, Size, this.FontColor, this.TextToDraw,
                 this.Face, this.Angle, this.Style);
             // The constructor resets ScaleSize and leaves KeepColorWhenSelected unset, so both are
-            // copied here. RotateAtCorner is not copied.
+            // copied here, along with RotateAtCorner.
             item.ScaleSize = ScaleSize;
+            item.RotateAtCorner = this.RotateAtCorner;
             item.KeepColorWhenSelected = this.KeepColorWhenSelected;
             FillClone(item);
             return item;
@@ -305,10 +306,9 @@ namespace DorroTo.RenderControl.Primes
             strDXF = strDXF + sColor;
             sb.Append(strDXF);
 
-            // These numbers are written with the current culture's ToString, unlike the XML path,
-            // which uses the invariant culture.
-            sb.Append("10\n" + this.p1x.ToString() + "\n20\n" + this.p1y.ToString() + "\n" +
-                "40\n " + fHeight.ToString() + "\n1\n" + this.sTextToDraw + "\n");
+            // These numbers are written with the invariant culture, like the XML path.
+            sb.Append("10\n" + this.p1x.ToString(System.Globalization.CultureInfo.InvariantCulture) + "\n20\n" + this.p1y.ToString(System.Globalization.CultureInfo.InvariantCulture) + "\n" +
+                "40\n " + fHeight.ToString(System.Globalization.CultureInfo.InvariantCulture) + "\n1\n" + this.sTextToDraw + "\n");
         }
 
 
