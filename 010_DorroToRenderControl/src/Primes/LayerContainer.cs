@@ -218,10 +218,17 @@ namespace DorroTo.RenderControl.Primes
             }
             try
             {
-                // Stored as a string here, while GetObjectData writes an int, so the cast fails
-                // for data written by that method and the colour falls back to white.
-                obj = info.GetValue("Color", typeof(string));
-                this.color = MyUtility.ConvertStringToColor((string)obj);
+                // GetObjectData writes an int ARGB value; data holding a string is still read
+                // through the string conversion.
+                obj = info.GetValue("Color", typeof(object));
+                if (obj is int)
+                {
+                    this.color = Color.FromArgb((int)obj);
+                }
+                else
+                {
+                    this.color = MyUtility.ConvertStringToColor((string)obj);
+                }
             }
             catch
             {
@@ -247,14 +254,40 @@ namespace DorroTo.RenderControl.Primes
             }
             try
             {
-                // GetObjectData never writes DrawOrder, so a round trip through it always restores
-                // DRAWORDER_NOTSET.
+                // Data written without DrawOrder restores DRAWORDER_NOTSET.
                 obj = info.GetValue("DrawOrder", typeof(int));
                 this.DrawOrder = (int)obj;
             }
             catch
             {
                 this.DrawOrder = DRAWORDER_NOTSET;
+            }
+            try
+            {
+                obj = info.GetValue("DisplayName", typeof(string));
+                this.sDisplayName = (string)obj;
+            }
+            catch
+            {
+                this.sDisplayName = null;
+            }
+            try
+            {
+                obj = info.GetValue("ClosePoly", typeof(bool));
+                this.bClosePoly = (bool)obj;
+            }
+            catch
+            {
+                this.bClosePoly = false;
+            }
+            try
+            {
+                obj = info.GetValue("CustomDrawingInformation", typeof(Dictionary<string, string>));
+                this.m_dctCustomDrawingInformation = (Dictionary<string, string>)obj;
+            }
+            catch
+            {
+                this.m_dctCustomDrawingInformation = null;
             }
         }
 
@@ -274,6 +307,10 @@ namespace DorroTo.RenderControl.Primes
 			info.AddValue("Color", this.color.ToArgb());
             info.AddValue("SaveAsPoly", this.bSaveAsPoly);
             info.AddValue("Invisible", this.Invisible);
+            info.AddValue("DrawOrder", this.DrawOrder);
+            info.AddValue("DisplayName", this.sDisplayName);
+            info.AddValue("ClosePoly", this.bClosePoly);
+            info.AddValue("CustomDrawingInformation", this.m_dctCustomDrawingInformation);
         }
         #endregion
 
@@ -432,8 +469,14 @@ namespace DorroTo.RenderControl.Primes
             }
             else
             {
-                // Without sorting, the chain always starts at prime 0 (iClosestPrime is still 0),
-                // and its orientation is chosen by whichever endpoint lies closer to prime 1.
+                // Without sorting, the chain starts at the first line or arc (prime 0 when it is
+                // one), and its orientation is chosen by whichever endpoint lies closer to prime 1.
+                while (iClosestPrime < alDrawPrimes.Count - 1 &&
+                    alDrawPrimes[iClosestPrime].GetType() != typeof(DrawLine) &&
+                    alDrawPrimes[iClosestPrime].GetType() != typeof(DrawArc))
+                {
+                    iClosestPrime++;
+                }
                 alDrawnPrimes.Add(iClosestPrime);
                 PointF[] orgChkPt = new PointF[2];
                 // With only one prime, orgChkPt stays at (0,0), so the endpoint nearer the origin
@@ -527,7 +570,11 @@ namespace DorroTo.RenderControl.Primes
                         }
                         break;
                 }
-                alPolyLines.Add(bulge);
+                if (alDrawPrimes[iClosestPrime].GetType() == typeof(DrawLine) ||
+                    alDrawPrimes[iClosestPrime].GetType() == typeof(DrawArc))
+                {
+                    alPolyLines.Add(bulge);
+                }
             }
             // Each pass of the outer loop scans all unused primes once. Up to Count passes are
             // made, which is enough even when only one prime joins per pass; the loop stops early
@@ -662,17 +709,17 @@ namespace DorroTo.RenderControl.Primes
                         }
                     }
                 }
-                // Runs after every scan pass, not just once at the end, so an open polyline gets
-                // the current end point appended after each pass. When bClosePoly is set, no
-                // closing vertex is added because the closed flag (70 = 1) implies the last edge.
-                if (!bClosePoly)
-                {
-                    float[] sbulge = new float[3];
-                    sbulge[0] = currentPoint.X;
-                    sbulge[1] = currentPoint.Y;
-                    sbulge[2] = 0;
-                    alPolyLines.Add(sbulge);
-                }
+            }
+            // Runs once after all scan passes, so an open polyline gets the current end point
+            // appended once. When bClosePoly is set, no closing vertex is added because the
+            // closed flag (70 = 1) implies the last edge.
+            if (!bClosePoly)
+            {
+                float[] sbulge = new float[3];
+                sbulge[0] = currentPoint.X;
+                sbulge[1] = currentPoint.Y;
+                sbulge[2] = 0;
+                alPolyLines.Add(sbulge);
             }
             return alPolyLines;
         }
@@ -773,12 +820,12 @@ namespace DorroTo.RenderControl.Primes
                 foreach (float[] element in alPrimes)
                 {
                     //10[f] 20[f]
-                    sb.Append(" 10\n" + element[0].ToString() + "\n");
-                    sb.Append(" 20\n" + element[1].ToString() + "\n");
+                    sb.Append(" 10\n" + element[0].ToString(CultureInfo.InvariantCulture) + "\n");
+                    sb.Append(" 20\n" + element[1].ToString(CultureInfo.InvariantCulture) + "\n");
                     //bulge 42[f] 
                     if (element[2] != 0)
                     {
-                        sb.Append(" 42\n" + element[2].ToString() + "\n");
+                        sb.Append(" 42\n" + element[2].ToString(CultureInfo.InvariantCulture) + "\n");
                     }
                 }
 
@@ -828,18 +875,19 @@ namespace DorroTo.RenderControl.Primes
                         foreach (float[] element in alPrimes)
                         {
                             //10[f] 20[f]
-                            sb.Append(" 10\n" + element[0].ToString() + "\n");
-                            sb.Append(" 20\n" + element[1].ToString() + "\n");
+                            sb.Append(" 10\n" + element[0].ToString(CultureInfo.InvariantCulture) + "\n");
+                            sb.Append(" 20\n" + element[1].ToString(CultureInfo.InvariantCulture) + "\n");
                             //bulge 42[f] 
                             if (element[2] != 0)
                             {
-                                sb.Append(" 42\n" + element[2].ToString() + "\n");
+                                sb.Append(" 42\n" + element[2].ToString(CultureInfo.InvariantCulture) + "\n");
                             }
                         }
                     }
                 }
-                // Throws when FindPolyGroups returned no groups, which happens when oPrimes is
-                // empty.
+                // FindPolyGroups returns no groups when oPrimes is empty, and then nothing
+                // ungrouped is written.
+                if (alGroup.Count > 0)
                 foreach (IDrawItems curLItem in (ArrayList)alGroup[0])
                 {
                     if (!((curLItem is DrawDimensionLine) && (bExportDimensionLine == false)))
@@ -983,6 +1031,7 @@ namespace DorroTo.RenderControl.Primes
             lc.color = this.color;
             lc.bSaveAsPoly = this.bSaveAsPoly;
             lc.Invisible = this.Invisible;
+            lc.bClosePoly = this.bClosePoly;
             lc.oPrimes = new ArrayList();
 
             //copy each prime
