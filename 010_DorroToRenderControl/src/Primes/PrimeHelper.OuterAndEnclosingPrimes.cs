@@ -559,6 +559,7 @@ namespace DorroTo.RenderControl.Primes
                             }
                         }
                     }
+                    else break;
                 }
             }
 
@@ -579,12 +580,6 @@ namespace DorroTo.RenderControl.Primes
         /// </summary>
         public static float GetNormalDistance(object DrawPrime, PointF AtPoint)
         {
-            bool bXIsVert = false;
-            bool bYIsVert = false;
-            float fInverseM = 0.0f;
-            float fInverseB = 0.0f;
-            float fLeft = 0.0f;
-            float fRight = 0.0f;
             float fHorM = 0.0f;
             PointF pRes = new PointF(0.0f, 0.0f);
 
@@ -598,25 +593,12 @@ namespace DorroTo.RenderControl.Primes
 
                 float fDeltaX = dl.X2 - dl.X1;
                 fHorM = dl.Y2 - dl.Y1;
-                // A zero X delta means the line is vertical, so the perpendicular is horizontal
-                // (slope 0). A zero Y delta means the line is horizontal, and float.MinValue
-                // stands in for a near-vertical perpendicular.
-                if (fDeltaX == 0.0f) bYIsVert = true;
-                else if (fHorM == 0.0f) bXIsVert = true;
 
-                if (bXIsVert) fInverseM = float.MinValue;
-                else if (bYIsVert) fInverseM = 0.0f;
-                else fInverseM = -1 / ((dl.Y2 - dl.Y1) / (dl.X2 - dl.X1));
-
-                fInverseB = AtPoint.Y - fInverseM * AtPoint.X;
-                // The perpendicular is stretched from float.MinValue to float.MaxValue in X, so it
-                // always crosses the infinite extension of the line.
-                fLeft = float.MinValue;
-                float fTop = fInverseM * fLeft + fInverseB;
-                fRight = float.MaxValue;
-                float fBottom = fInverseM * fRight + fInverseB;
-                dlConnect = new DrawLine(fLeft, fTop, fRight, fBottom, dl.LineWidth, dl.LineColor, dl.LineStyle);
-                ip = DoTheyIntersect(dl, dlConnect, ref pConnect, ref pRes);
+                // The foot of the perpendicular is found by projecting AtPoint onto the infinite
+                // extension of the line.
+                float fLenSq = fDeltaX * fDeltaX + fHorM * fHorM;
+                float fT = fLenSq == 0.0f ? 0.0f : ((AtPoint.X - dl.X1) * fDeltaX + (AtPoint.Y - dl.Y1) * fHorM) / fLenSq;
+                pConnect = new PointF(dl.X1 + fT * fDeltaX, dl.Y1 + fT * fHorM);
 
                 return (float)Math.Sqrt(Math.Pow(AtPoint.X - pConnect.X, 2) + Math.Pow(AtPoint.Y - pConnect.Y, 2));
             }
