@@ -57,10 +57,10 @@ namespace DorroTo.RenderControl.Primes
                 else if (alPrimes[i] is DrawText) continue;
                 #endregion x1 y1 x2 y2
 
-                float mx1 = 0.0f;
-                float my1 = 0.0f;
-                float mx2 = 0.0f;
-                float my2 = 0.0f;
+                float mx1 = x1;
+                float my1 = y1;
+                float mx2 = x2;
+                float my2 = y2;
                 double dist1 = 0.0;
                 double dist2 = 0.0;
 
@@ -96,8 +96,8 @@ namespace DorroTo.RenderControl.Primes
                     dist1 = Math.Sqrt(Math.Pow((double)(mx1 - x1), 2.0) + Math.Pow((double)(my1 - y1), 2.0));
                     dist2 = Math.Sqrt(Math.Pow((double)(mx2 - x1), 2.0) + Math.Pow((double)(my2 - y1), 2.0));
 
-                    if (rDMin1 < 0) rDMin1 = dist1;
-                    if (rDMin2 < 0) rDMin2 = dist1;
+                    if (rDMin1 < 0) { rDMin1 = dist1; rIndex1 = j; }
+                    if (rDMin2 < 0) { rDMin2 = dist1; rIndex2 = j; }
 
                     if (rDMin1 > dist1) { rDMin1 = dist1; rIndex1 = j; }
                     if (rDMin1 > dist2) { rDMin1 = dist2; rIndex1 = j; }
@@ -189,15 +189,15 @@ namespace DorroTo.RenderControl.Primes
 
                                 #region new Org
                                 // The current line is trimmed by the same farther-end rule, using
-                                // the x1..y2 values that are in scope at this point.
-                                if (Math.Sqrt(Math.Pow((double)(pIntersect1.X - x1), 2.0) + Math.Pow((double)(pIntersect1.Y - y1), 2.0)) >
-                                    Math.Sqrt(Math.Pow((double)(pIntersect1.X - x2), 2.0) + Math.Pow((double)(pIntersect1.Y - y2), 2.0)))
+                                // the current line's own end points.
+                                if (Math.Sqrt(Math.Pow((double)(pIntersect1.X - oDL.X1), 2.0) + Math.Pow((double)(pIntersect1.Y - oDL.Y1), 2.0)) >
+                                    Math.Sqrt(Math.Pow((double)(pIntersect1.X - oDL.X2), 2.0) + Math.Pow((double)(pIntersect1.Y - oDL.Y2), 2.0)))
                                 {   //Right End
-                                    oDLNew = new DrawLine(x1, y1, pIntersect1.X, pIntersect1.Y, oDL.LineWidth, oDL.LineColor, oDL.LineStyle);
+                                    oDLNew = new DrawLine(oDL.X1, oDL.Y1, pIntersect1.X, pIntersect1.Y, oDL.LineWidth, oDL.LineColor, oDL.LineStyle);
                                 }
                                 else
                                 {   //Left End
-                                    oDLNew = new DrawLine(pIntersect1.X, pIntersect1.Y, x2, y2, oDL.LineWidth, oDL.LineColor, oDL.LineStyle);
+                                    oDLNew = new DrawLine(pIntersect1.X, pIntersect1.Y, oDL.X2, oDL.Y2, oDL.LineWidth, oDL.LineColor, oDL.LineStyle);
                                 }
                                 oDLNew.Group = oDL.Group;
                                 oDLNew.PolyGroup = oDL.PolyGroup;
@@ -220,14 +220,14 @@ namespace DorroTo.RenderControl.Primes
 
                                         GetIntersectPoints(oDL2, oDA, ref pIntersect1, ref pIntersect2);
 
-                                        if (Math.Sqrt(Math.Pow((double)(pIntersect1.X - x1), 2.0) + Math.Pow((double)(pIntersect1.Y - y1), 2.0)) >
-                                            Math.Sqrt(Math.Pow((double)(pIntersect1.X - x2), 2.0) + Math.Pow((double)(pIntersect1.Y - y2), 2.0)))
+                                        if (Math.Sqrt(Math.Pow((double)(pIntersect1.X - oDL2.X1), 2.0) + Math.Pow((double)(pIntersect1.Y - oDL2.Y1), 2.0)) >
+                                            Math.Sqrt(Math.Pow((double)(pIntersect1.X - oDL2.X2), 2.0) + Math.Pow((double)(pIntersect1.Y - oDL2.Y2), 2.0)))
                                         {   //Right End
-                                            oDLNew2 = new DrawLine(x1, y1, pIntersect1.X, pIntersect1.Y, oDL2.LineWidth, oDL2.LineColor, oDL2.LineStyle);
+                                            oDLNew2 = new DrawLine(oDL2.X1, oDL2.Y1, pIntersect1.X, pIntersect1.Y, oDL2.LineWidth, oDL2.LineColor, oDL2.LineStyle);
                                         }
                                         else
                                         {   //Left End
-                                            oDLNew2 = new DrawLine(pIntersect1.X, pIntersect1.Y, x2, y2, oDL2.LineWidth, oDL2.LineColor, oDL2.LineStyle);
+                                            oDLNew2 = new DrawLine(pIntersect1.X, pIntersect1.Y, oDL2.X2, oDL2.Y2, oDL2.LineWidth, oDL2.LineColor, oDL2.LineStyle);
                                         }
                                         oDLNew2.Group = oDL2.Group;
                                         oDLNew2.PolyGroup = oDL2.PolyGroup;
@@ -835,13 +835,15 @@ namespace DorroTo.RenderControl.Primes
                             {
                                 case DrawRegion.RegionType.Line:
                                     DrawRegion.RegionLine line = (DrawRegion.RegionLine)ri2.Item;
-                                    // When a region line seeds the values, only its start end is
-                                    // taken.
+                                    // When a region line seeds the values, its start end seeds
+                                    // them and its second end is compared as well.
                                     if (first)
                                     {
                                         dX = line.X1;
                                         dY = line.Y1;
                                         first = false;
+                                        if (line.X2 < dX) dX = line.X2;
+                                        if (line.Y2 < dY) dY = line.Y2;
                                     }
                                     else
                                     {
