@@ -419,6 +419,7 @@ namespace DorroTo.RenderControl.Primes
 		public static RectangleF GetLimitsLineArc(ArrayList alDrawPrimes)
 		{
 			bool primeCalculated;
+			bool firstTime = true;
 			RectangleF returnrectf = RectangleF.Empty;
 
 			for (int i = 0; i < alDrawPrimes.Count; i++)
@@ -439,12 +440,12 @@ namespace DorroTo.RenderControl.Primes
 				}
 				if (primeCalculated)
 				{
-					// The union is seeded only when index 0 is a line or arc. If the first item is
-					// some other kind, the Empty start rectangle is unioned in, which includes the
-					// point (0,0).
-					if (i == 0)
+					// The union is seeded by the first line or arc found, wherever it sits in the
+					// list, so the Empty start rectangle is never unioned in.
+					if (firstTime)
 					{
 						returnrectf = rect;
+						firstTime = false;
 					}
 					else
 					{
@@ -616,9 +617,8 @@ namespace DorroTo.RenderControl.Primes
         {
             if (!string.IsNullOrEmpty(source))
             {
-                // Exponents such as "1E-05", which G9 can write, do not match this pattern, so
-                // such a string returns null.
-                var valuePattern = @"\s*-?\d+\.?\d*\s*";
+                // Exponents such as "1E-05", which G9 can write, are accepted by this pattern.
+                var valuePattern = @"\s*-?\d+\.?\d*(?:[eE][-+]?\d+)?\s*";
                 var rowPattern = @"\s*\{(" + valuePattern + "," + valuePattern + "," + valuePattern + "," + valuePattern + "," + valuePattern + @")\}\s*";
                 var stringPattern = "^" + rowPattern + "," + rowPattern + "," + rowPattern + "," + rowPattern + "," + rowPattern + "$";
                 var rex = new Regex(stringPattern);
