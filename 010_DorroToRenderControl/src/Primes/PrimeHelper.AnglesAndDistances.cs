@@ -28,6 +28,7 @@ namespace DorroTo.RenderControl.Primes
             double EndAngle = StartAngle + ArcAngle;
             // Work with positive start angle from zero to 2Pi and positive endangle up to 2Pi.
             if (StartAngle < 0) StartAngle = 2 * Math.PI + StartAngle;
+            if (EndAngle < 0) EndAngle = 2 * Math.PI + EndAngle;
             if (EndAngle > 2 * Math.PI) EndAngle -= 2 * Math.PI;
 
             double Top;
@@ -43,7 +44,7 @@ namespace DorroTo.RenderControl.Primes
              * is included if it lies within the start and end points.
              * 
              */
-            if ((StartAngle <= Math.PI) && (EndAngle >= Math.PI))
+            if (((StartAngle <= Math.PI) && (EndAngle >= Math.PI)) || ((EndAngle < StartAngle) && ((StartAngle <= Math.PI) || (EndAngle >= Math.PI))))
                 Left = CenterX - Radius;
             else
             {
@@ -73,7 +74,7 @@ namespace DorroTo.RenderControl.Primes
 
             /* Find Y Top, Top is defined as being towards CY - R. 
              */
-            if ((StartAngle <= 3 * Math.PI / 2) && ((EndAngle > 3 * Math.PI / 2) || (EndAngle < StartAngle)))
+            if (((StartAngle <= 3 * Math.PI / 2) && (EndAngle > 3 * Math.PI / 2)) || ((EndAngle < StartAngle) && ((StartAngle <= 3 * Math.PI / 2) || (EndAngle > 3 * Math.PI / 2))))
                 Top = CenterY - Radius;
             else
             {
@@ -98,7 +99,7 @@ namespace DorroTo.RenderControl.Primes
 
             /* Find Bottom.  
              */
-            if (((StartAngle <= Math.PI / 2) || (StartAngle > EndAngle)) && (EndAngle >= Math.PI / 2))
+            if (((StartAngle <= Math.PI / 2) && (EndAngle >= Math.PI / 2)) || ((StartAngle > EndAngle) && ((StartAngle <= Math.PI / 2) || (EndAngle >= Math.PI / 2))))
                 Bottom = CenterY + Radius;
             else
             {
