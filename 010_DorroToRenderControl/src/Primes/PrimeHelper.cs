@@ -172,10 +172,40 @@ namespace DorroTo.RenderControl.Primes
                 {
                     DrawArc arc = (DrawArc)oPrime;
                     PointF p = new PointF(arc.CenterX, arc.CenterY);
-                    // Only Sx scales the radius, and the centre is not transformed, so arcs keep
-                    // their position. Unequal Sx and Sy cannot map a circle to an arc anyway.
+                    Transform(ref p, Sx, Sy);
+                    // Only Sx scales the radius, and the centre is transformed like the line end
+                    // points. Unequal Sx and Sy cannot map a circle to an arc anyway.
                     DrawArc arc2 = new DrawArc(p.X, p.Y, arc.Height / 2 * Sx, arc.StartAngleRaw, arc.EndAngleRaw, arc.LineWidth, arc.LineColor, arc.LineStyle);
                     oLC.oPrimes.Add(arc2);
+                }
+                else if (oPrime is DrawRegion)
+                {
+                    ArrayList regionPrimes = ((DrawRegion)oPrime).RegionItems;
+                    for (int i = 0; i < regionPrimes.Count; i++)
+                    {
+                        DrawRegion.RegionItem pri = (DrawRegion.RegionItem)regionPrimes[i];
+                        switch (pri.Type)
+                        {
+                            case DrawRegion.RegionType.Line:
+                                DrawRegion.RegionLine regline = (DrawRegion.RegionLine)pri.Item;
+                                DrawLine lin = new DrawLine();
+                                PointF p1 = new PointF(regline.X1, regline.Y1);
+                                PointF p2 = new PointF(regline.X2, regline.Y2);
+                                Transform(ref p1, Sx, Sy);
+                                Transform(ref p2, Sx, Sy);
+                                DrawLine line2 = new DrawLine(p1.X, p1.Y, p2.X, p2.Y, lin.LineWidth, lin.LineColor, lin.LineStyle);
+                                oLC.AddPrime(line2);
+                                break;
+                            case DrawRegion.RegionType.Arc:
+                                DrawRegion.RegionArc regarc = (DrawRegion.RegionArc)pri.Item;
+                                DrawArc arc = new DrawArc();
+                                PointF p = new PointF(regarc.CenterX, regarc.CenterY);
+                                Transform(ref p, Sx, Sy);
+                                DrawArc arc2 = new DrawArc(p.X, p.Y, regarc.Radius * Sx, (360 - regarc.StartAngle) - (regarc.EndAngle), 360 - regarc.StartAngle, arc.LineWidth, arc.LineColor, arc.LineStyle);
+                                oLC.AddPrime(arc2);
+                                break;
+                        }
+                    }
                 }
             }
             RecalculateLimits(oLC);
@@ -241,11 +271,11 @@ namespace DorroTo.RenderControl.Primes
                                 DrawArc arc = new DrawArc();
                                 PointF p = new PointF(regarc.CenterX, regarc.CenterY);
                                 Rotate(ref p, fAngle, pPivot);
-                                // Region arcs store their angles in the other direction. The new
-                                // start is 360 - StartAngle - EndAngle and the end is 360 -
-                                // StartAngle. For example, a start of 30 with a sweep of 90 gives
-                                // 240 to 330.
-                                DrawArc arc2 = new DrawArc(p.X, p.Y, regarc.Radius, (360 - regarc.StartAngle) - (regarc.EndAngle), 360 - regarc.StartAngle, arc.LineWidth, arc.LineColor, arc.LineStyle);
+                                // Region arcs store their angles in the other direction. Before
+                                // fAngle is added, the new start is 360 - StartAngle - EndAngle
+                                // and the end is 360 - StartAngle. For example, a start of 30 with
+                                // a sweep of 90 gives 240 to 330.
+                                DrawArc arc2 = new DrawArc(p.X, p.Y, regarc.Radius, (360 - regarc.StartAngle) - (regarc.EndAngle) + fAngle, 360 - regarc.StartAngle + fAngle, arc.LineWidth, arc.LineColor, arc.LineStyle);
                                 oLC.AddPrime(arc2);
                                 break;
                         }
