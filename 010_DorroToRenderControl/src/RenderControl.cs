@@ -964,6 +964,11 @@ namespace DorroTo.RenderControl
 
         private void CleanBuffers()
         {
+            if (m_oGraphics != null)
+            {
+                m_oGraphics.Dispose();
+                m_oGraphics = null;
+            }
             if (surface != null)
             {
                 surface.Dispose();
@@ -1004,12 +1009,15 @@ namespace DorroTo.RenderControl
                             Image img = FENMEROEncryptedHelper.LoadImage(this.customBackgroundPath);
                             if (img != null)
                             {
+                                bitmapImage.Dispose();
                                 bitmapImage = new System.Drawing.Bitmap(img);
+                                img.Dispose();
                             }
                         }
                     }
                     catch
                     {
+                        bitmapImage.Dispose();
                         bitmapImage = new System.Drawing.Bitmap(xxWidth, yyHeight);
                     }
                     // The resolution is forced to 96 DPI so that DrawImage(image, x, y) draws one
@@ -1090,6 +1098,7 @@ namespace DorroTo.RenderControl
                     // grphBitmap is not released if one of the DrawImage calls above throws,
                     // because it is disposed only here.
                     grphBitmap.Dispose();
+                    bitmapImage.Dispose();
                 }
                 else
                 {
@@ -1129,10 +1138,10 @@ namespace DorroTo.RenderControl
                         oRP.BackgroundColor = this.FallbackBackgroundColor;
                         oRP.LineColorInsteadOfWhite = this.LineColorInsteadOfWhite;
                         // These render parameters and graphics are kept for mouse hit-testing and
-                        // coordinate display. m_oGraphics refers to a Graphics that is disposed
-                        // when this using block ends.
+                        // coordinate display. m_oGraphics draws on the back buffer and is released
+                        // when the buffer is rebuilt.
                         m_oRenderParams = oRP;
-                        m_oGraphics = g;
+                        m_oGraphics = System.Drawing.Graphics.FromImage(surface);
 
 
                         // A rotated drawing goes through a RenderDrawing instance onto a separate
@@ -1154,13 +1163,14 @@ namespace DorroTo.RenderControl
                             renderDrawing.Zoom = this.m_dZoom;
                             renderDrawing.OffsetX = this.m_dOffsetX;
                             renderDrawing.OffsetY = this.m_dOffsetY;
-                            // bmpRotate is never disposed here, only grfxRotated. Each rebuild of
-                            // a rotated drawing allocates a new bitmap the size of the control.
+                            // bmpRotate and grfxRotated are disposed once the rotated drawing has
+                            // been composited onto the surface.
                             Bitmap bmpRotate = new Bitmap(xxWidth, yyHeight);
                             Graphics grfxRotated = Graphics.FromImage(bmpRotate);
                             renderDrawing.DrawOnMe(grfxRotated, surface.Width, surface.Height, this.fBlackOnWhite, renderDrawing.WireOnly, Color.Transparent, null, oRP);
                             g.DrawImage(bmpRotate, 0, 0);
                             grfxRotated.Dispose();
+                            bmpRotate.Dispose();
                         }
                         else
                         {
@@ -1304,6 +1314,7 @@ namespace DorroTo.RenderControl
                 // filter list would keep the disposed control alive, and key messages would keep
                 // reaching it.
                 Application.RemoveMessageFilter((IMessageFilter)this);
+                CleanBuffers();
                 if (components != null)
                 {
                     components.Dispose();
