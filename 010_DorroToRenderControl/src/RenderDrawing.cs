@@ -329,9 +329,12 @@ namespace DorroTo.RenderControl
             {
                 // The +1 matches the canvas size used elsewhere, for example in the hit-test
                 // regions.
-                var oTempBmp = CreateBitmapFromPrimes(renderParams, renderParams.TotalCanvasWidth+1, renderParams.TotalCanvasHeight+1, backgroundColor);
-                grph.Clear(backgroundColor);
-                RotateImage(this.m_oPrimeContainers, grph, oTempBmp,this.m_dOffsetX, this.m_dOffsetY);
+                using (var oTempBmp = CreateBitmapFromPrimes(renderParams, renderParams.TotalCanvasWidth+1, renderParams.TotalCanvasHeight+1, backgroundColor))
+                {
+                    grph.Clear(backgroundColor);
+                    // The blank bitmap that RotateImage returns is not used here.
+                    RotateImage(this.m_oPrimeContainers, grph, oTempBmp,this.m_dOffsetX, this.m_dOffsetY).Dispose();
+                }
             }
         }
 
@@ -368,11 +371,13 @@ namespace DorroTo.RenderControl
             float fAngle = 0f;
             if (CalculateRotationAngle(m_oPrimeContainers, ref fAngle))
             {
+                using (Bitmap oSource = new Bitmap(oBitmap))
                 using (Graphics g = System.Drawing.Graphics.FromImage(oBitmap))
                 {
-                    // Rotation draws back onto the same bitmap it reads from, over the unrotated
-                    // image, within the same bounds.
-                    RotateImage(m_oPrimeContainers, g, oBitmap);
+                    // Rotation reads from a copy and draws onto the cleared bitmap, within the
+                    // same bounds.
+                    g.Clear(Color.White);
+                    RotateImage(m_oPrimeContainers, g, oSource).Dispose();
                 }
             }
 
@@ -512,10 +517,9 @@ namespace DorroTo.RenderControl
                             }
                         }
 
-                        // Only the last glass prime found in the container is kept and drawn after
-                        // everything else. Earlier glass primes in the same container are not
-                        // drawn by this method.
-                        IDrawItems oTopMostGlassPrime = null;
+                        // Every glass prime found in the container is kept and drawn after
+                        // everything else, in the order found.
+                        List<IDrawItems> oTopMostGlassPrimes = new List<IDrawItems>();
                         for (int iLP = 0; iLP < oPC.oLayers.Count; iLP++)
                         {
                             LayerContainer oLC = (LayerContainer)oPC.oLayers[iLP];
@@ -539,7 +543,7 @@ namespace DorroTo.RenderControl
 
                                                 if (oLC.sLayerName == "Glass" || oLC.sLayerName == "Top Glass" || oLC.sLayerName == "Bottom Glass")
                                                 {
-                                                    oTopMostGlassPrime = oPrimeDrawUsingLC;;
+                                                    oTopMostGlassPrimes.Add(oPrimeDrawUsingLC);
                                                 }
                                                 else
                                                 {
@@ -552,7 +556,7 @@ namespace DorroTo.RenderControl
                             }
 
                         }
-                        if (oTopMostGlassPrime != null)
+                        foreach (IDrawItems oTopMostGlassPrime in oTopMostGlassPrimes)
                         {
                             // Drawn after all other layers of this container so the glass is
                             // painted over them.
@@ -1047,7 +1051,7 @@ namespace DorroTo.RenderControl
                     // In this case, the drawing is taller than wide, and we want it to fill the drawable height (within
                     // a margin), but the width of the drawing falls short calculably.
                     // As a result, we need to scale on the X (since it is the missing half).
-                    double dNewPrimeDrawingWidth = dPrimeHeightTimesDrawableWidth / renderParams.TotalCanvasHeight;
+                    double dNewPrimeDrawingWidth = dPrimeHeightTimesDrawableWidth / dCanvasDrawableHeight;
                     double btwResizeWidthScale = (dNewPrimeDrawingWidth - dPrimeWidth) / 2.0f; // Indicates half. Negate to flip direction.
 
                     // Set MaxX so that the right side can extend the distance of the above scale factor.
@@ -1062,7 +1066,7 @@ namespace DorroTo.RenderControl
                     // In this case, the drawing is wider than tall, and we want it to fill the drawable width (within
                     // a margin), but the height of the drawing falls short calculably.
                     // As a result, we need to scale on the Y (since it is the missing half).
-                    double dNewPrimeDrawingHeight = dPrimeWidthTimesDrawableHeight / renderParams.TotalCanvasWidth;
+                    double dNewPrimeDrawingHeight = dPrimeWidthTimesDrawableHeight / dCanvasDrawableWidth;
                     double dOverallHeightResize = (dNewPrimeDrawingHeight - dPrimeHeight) / 2.0f; // Indicates half. Negate to flip direction.
 
                     // Set MaxY so that the top side can extend the distance of the above scale factor.
