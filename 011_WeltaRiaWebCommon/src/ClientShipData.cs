@@ -659,15 +659,14 @@ namespace WeltaRia.WebCommon
 
                 //<tax1>tax1</tax1>
                 xtw.WriteStartElement("tax1", null);
-                // Tax1 and Tax2 are written with the current thread culture, but read back with
-                // the invariant culture or the CultureInfo attribute; under a culture with a comma
-                // decimal separator, 0.5 is written as "0,5" and fails or misreads on load.
-                xtw.WriteAttributeString("Value", client.Tax1.ToString());
+                // Tax1 and Tax2 are written with the invariant culture, so 0.5 is always "0.5"
+                // and matches the invariant parse on load.
+                xtw.WriteAttributeString("Value", client.Tax1.ToString(culture));
                 xtw.WriteEndElement();
 
                 //<tax2>tax2</tax2>
                 xtw.WriteStartElement("tax2", null);
-                xtw.WriteAttributeString("Value", client.Tax2.ToString());
+                xtw.WriteAttributeString("Value", client.Tax2.ToString(culture));
                 xtw.WriteEndElement();
 
                 //<extradata>string</extradata>
