@@ -405,7 +405,7 @@ namespace WeltaRia.WebCommon
             // Starts as legacy (-1). A document with no SerializationVersion element takes the
             // older LastUpdate format. A document with version 0 or higher takes the round-trip
             // format.
-            _serializationVersion = -1;
+            int serializationVersion = -1;
 
             foreach (XmlNode childNode in rootNode.ChildNodes)
             {
@@ -423,7 +423,7 @@ namespace WeltaRia.WebCommon
                     case "SerializationVersion":
                         // Convert.ToInt32 uses the current culture. Plain digits parse the same
                         // under any culture.
-                        _serializationVersion = Convert.ToInt32(childNode.InnerText);
+                        serializationVersion = Convert.ToInt32(childNode.InnerText);
                         break;
 
                     case "Password":
@@ -452,7 +452,7 @@ namespace WeltaRia.WebCommon
                         //well, this is to mitigate a bug introduced in 4.0; the LastUpdate date was being written out in the default set of cultural settings;
                         //this meant that if you changed the cultural settings of the windows user the UserData would not load.
                         //this also changed the way this date is being stored into a version serialized object to avoid problems in the future.
-                        if (_serializationVersion >= 0)
+                        if (serializationVersion >= 0)
                         {
                             //we will assume this changed the way it serialized.
                             LastUpdate = DateTime.ParseExact(childNode.InnerText, "yyyy-MM-ddTHH:mm:ss.fffffff", dataFormatter);
