@@ -326,6 +326,11 @@ namespace WeltaRia.WebCommon
 			int N;
 			Boolean bReturn = false;
 
+			if (String.IsNullOrEmpty(sPassword))
+			{
+				return false;
+			}
+
 			N = DomainList.Length;
 			for (iAuthenticateToken = 0; iAuthenticateToken < N; iAuthenticateToken++)
 			{
