@@ -323,7 +323,7 @@ namespace WeltaRia.WebCommon
                     if (conto.MaskCount < conto.MaxMasks)
                         return conto.GetValue(Name);
                 }
-                throw new Exception("ERROR - unable to locate key (" + Name + ") in bit collection!");
+                return AddNewContainer().GetValue(Name);
             }
             else
             {
