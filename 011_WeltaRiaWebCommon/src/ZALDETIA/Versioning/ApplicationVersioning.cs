@@ -360,8 +360,8 @@ namespace ZALDETIA.Versioning
                         majorRevision = 0;
                     }
 
-                    int minorRevision = version.MajorRevision;
-                    if (minorRevision < 0)
+                    int minorRevision = version.Revision & 0xFFFF;
+                    if (version.Revision < 0)
                     {
                         minorRevision = 0;
                     }
