@@ -264,8 +264,8 @@ namespace WeltaRia.Parametrics
 					{
 						// When measured from the top, the value is the upper pane's glass height.
 						// The split line is the frame height minus that height and the upper
-						// pane's glass and daylight offsets.
-						proportion = FrameHeight - (proportion + glassSill[1] + doSill[1] + doHead[1] + glassHead[1]);
+						// pane's glass offsets.
+						proportion = FrameHeight - (proportion + glassSill[1] + glassHead[1]);
 
 					}
 				}
@@ -354,9 +354,9 @@ namespace WeltaRia.Parametrics
 					}
 
 					float detailX = doBotStartX[tempresult] - m_AL["Additional Detail " + i + " Side Offset"].f;
-					p1y = doBotStartX[tempresult] - m_AL["Additional Detail " + i + " Sill Offset"].f;
-					float detailWidth = doBotStartX[tempresult] + m_AL["Additional Detail " + i + " Side Offset"].f;
-					tempheight = doBotStartX[tempresult] + m_AL["Additional Detail " + i + " Head Offset"].f;
+					p1y = doBotStartY[tempresult] - m_AL["Additional Detail " + i + " Sill Offset"].f;
+					float detailWidth = doBotEndX[tempresult] + m_AL["Additional Detail " + i + " Side Offset"].f;
+					tempheight = doBotEndY[tempresult] + m_AL["Additional Detail " + i + " Head Offset"].f;
 
 					oLC.AddPrime(DrawRectangleRegen(detailX, p1y, detailWidth - detailX, tempheight - p1y, Color.White, 0, 0, DorroTo.RenderControl.Primes.PrimeFill.None));
 
@@ -459,6 +459,12 @@ namespace WeltaRia.Parametrics
 
 			}
 
+			if (!bIsNewGlassObject && glass.Count != (drawBOT ? 1 : 0) + (drawTOP ? 1 : 0))
+			{
+				glass = new WeltaRia.GlassList();
+				bIsNewGlassObject = true;
+			}
+
 			for (i = 0; i <= 1; i++)
 			{
 				if ((i == 0 && drawBOT) || (i == 1 && drawTOP))
@@ -470,9 +476,8 @@ namespace WeltaRia.Parametrics
 					}
 					else
 					{
-						// On reuse, the list must hold entries at both indexes 0 and 1 for any
-						// pane that is drawn.
-						oGlass = glass[i];
+						// On reuse, the list holds one entry per drawn pane, in pane order.
+						oGlass = glass[drawBOT ? i : 0];
 					}
 
 					// Reused glass records are cleared before they are refilled, so their segments
