@@ -190,6 +190,9 @@ namespace WeltaRiaEditor.Parts
                     cmd.ExecuteNonQuery();
                 }
 
+                node.ID = id;
+                SaveProductGroupsToPartTree(node);
+
                 // Children added while this node was unsaved hold -1 here. They get the real key
                 // before their own insert runs.
                 foreach (BrandEditNode child in node.Children)
@@ -233,7 +236,7 @@ namespace WeltaRiaEditor.Parts
                     cmd.ExecuteNonQuery();
                 }
 
-                // Product group rows are rewritten only on this update path, after the row itself.
+                // Product group rows are rewritten after the row itself.
                 SaveProductGroupsToPartTree(node);
 
                 // update the tree record name change
@@ -325,6 +328,7 @@ namespace WeltaRiaEditor.Parts
                 // The new row's key is taken as the highest NodeStringNodeID in the table right
                 // after the insert. It is handed to the children so they insert under it.
                 int newID = GetMaxNodeStringNodeID();
+                node.ID = newID;
                 foreach (BrandEditNode child in node.Children)
                 {
                     child.ParentID = newID;
@@ -569,12 +573,22 @@ namespace WeltaRiaEditor.Parts
                 }
                 else
                 {
+                    m_CheckBoxChangeOnDisplay = true;
                     for (int i = 0; i < lvProductGroupFiltering.Items.Count; i++)
                     {
                         lvProductGroupFiltering.Items[i].Checked = false;
+                        if (node.ProductFilteringCheckBoxes.ContainsKey((int)lvProductGroupFiltering.Items[i].Tag))
+                        {
+                            lvProductGroupFiltering.Items[i].ForeColor = Color.FromKnownColor(KnownColor.WindowText);
+                        }
+                        else
+                        {
+                            lvProductGroupFiltering.Items[i].ForeColor = Color.Gray;
+                        }
                     }
 
                     m_ProductFilteringCheckBoxChange = false;
+                    m_CheckBoxChangeOnDisplay = false;
                 }
 
                 // Assigning Checked raises cbxInheritParent_CheckedChanged when the value differs,
