@@ -119,8 +119,8 @@ namespace WeltaRiaEditor.Parts
                 "Edit Parts", MessageBoxButtons.YesNo) == DialogResult.Yes)
             {
                 // Clearing this skips the flags prompt below once the user accepts a tree rebuild.
-                // It is cleared before the rebuild runs, so the prompt stays skipped even if the
-                // rebuild fails and is rolled back.
+                // It is restored if the rebuild fails and is rolled back.
+                bool updatedFlags = m_UpdatedFlags;
                 m_UpdatedFlags = false;
 
                 // Change the cursor to the wait cursor
@@ -131,8 +131,8 @@ namespace WeltaRiaEditor.Parts
                 progressBarWindow.Icon = this.Icon;  //07-01-2014
 
                 // The whole rebuild runs in one transaction on the shared connection, so a failure
-                // part way leaves the tree as it was. Any exception is swallowed after the
-                // rollback, and the user sees no message.
+                // part way leaves the tree as it was. Any exception is reported to the user after
+                // the rollback.
                 SqlTransaction SQLTransaction = m_PartsConn.BeginTransaction(IsolationLevel.ReadCommitted, "RebuildPartTree");
                 try
                 {
@@ -146,7 +146,7 @@ namespace WeltaRiaEditor.Parts
 
                     SQLTransaction.Commit();
                 }
-                catch
+                catch (Exception ex)
                 {
                     try
                     {
@@ -154,6 +154,8 @@ namespace WeltaRiaEditor.Parts
                     }
                     catch
                     { }
+                    m_UpdatedFlags = updatedFlags;
+                    MessageBox.Show("The tree could not be rebuilt: " + ex.Message, "Edit Parts");
                 }
                 finally
                 {
