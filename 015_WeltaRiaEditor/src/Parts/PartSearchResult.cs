@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Data.SqlClient;
+using System.Globalization;
 using ZALDETIA.CommonLibrary;
 
 namespace WeltaRiaEditor.Parts
@@ -183,9 +184,9 @@ namespace WeltaRiaEditor.Parts
                 return String.Empty;
             try
             {
-                // The date is reformatted with the current culture's short date pattern, so the
-                // literal the server receives depends on the client culture.
-                value = DateTime.Parse(value).ToShortDateString();
+                // The date is reformatted as an unseparated yyyyMMdd literal, which the server
+                // reads the same way whatever the client culture.
+                value = DateTime.Parse(value).ToString("yyyyMMdd", CultureInfo.InvariantCulture);
             }
             catch
             {
