@@ -97,7 +97,7 @@ namespace SharedExternal  {
                         int pkBrandID = Convert.ToInt32(dr["PKBrandID"]);
                         int id = Convert.ToInt32(dr["BrandID"]);
 
-                        dictPKIDsToBrandIDs.Add(id, pkBrandID);
+                        dictPKIDsToBrandIDs.Add(pkBrandID, id);
                     }
                 }
             }
