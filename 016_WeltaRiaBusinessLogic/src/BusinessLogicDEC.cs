@@ -326,11 +326,8 @@ namespace WeltaRia.BusinessLogic
 
             foreach (MultilevelBom childBom in multiLevelBOM)
             {
-                // The indent grows on every pass through this loop and is never reset. Example:
-                // the first child is indented 5 more spaces, the second 10 more, so siblings after
-                // the first drift further right.
-                indent += new string(Convert.ToChar(" "), 5);
-                AddMultiLevelData(childBom, allBOM, indent);
+                // Each child is indented 5 more spaces than its parent, so siblings line up.
+                AddMultiLevelData(childBom, allBOM, indent + new string(Convert.ToChar(" "), 5));
             }
         }
 
