@@ -429,7 +429,7 @@ namespace WeltaRia.BusinessLogic
                 }
 
                 TreeNodeList nodeList = itemBL.GetProductTree(null, true, true, false, dictionaryRestrictToWindowSetsPerNomenclature, false, true);
-                QuestionSectionInformation productSelSection = BusinessLogicQandA.RefreshProductSelectionQuestions(null, nodeList, wgToBeConfigured.WindowCount() > 0, false, wgToBeConfigured.WindowSets[0], 0, wgToBeConfigured, dctDataAccess, false);
+                QuestionSectionInformation productSelSection = BusinessLogicQandA.RefreshProductSelectionQuestions(null, nodeList, wgToBeConfigured.WindowCount() > 0, false, wgToBeConfigured.WindowSets.Count > 0 ? wgToBeConfigured.WindowSets[0] : null, 0, wgToBeConfigured, dctDataAccess, false);
                 AWindowset productSelectionWindowset = null;
                 foreach (GlobalChange gc in globalChanges.Where(x => x.IsProductSelection))
                 {
