@@ -13,6 +13,9 @@ namespace WeltaRia.BusinessLogic
     /// </summary>
     public class BusinessLogicLineImport
     {
+        // Matches whose fallback is currently being followed on this thread.
+        [ThreadStatic]
+        private static HashSet<FENMEROImportMatch> fallbackChain;
         /// <summary>
         /// Returns null when the brand has no mapping; otherwise always returns a script, possibly
         /// with no windowsets.
@@ -241,13 +244,29 @@ namespace WeltaRia.BusinessLogic
             {
                 // Only the matches of the same condition are searched for the fallback name.
                 var nextMatch = condition.Matches.Where(i => i.Name.Equals(match.UseFallBackOnOutputFailure, StringComparison.OrdinalIgnoreCase)).FirstOrDefault();
+                if (fallbackChain == null)
+                {
+                    fallbackChain = new HashSet<FENMEROImportMatch>();
+                }
                 if (nextMatch != null)
                 {
                     logger.AddMessage(()=> "match [" + match.Name + "] has a fallback - processing " + match.UseFallBackOnOutputFailure);
                     // The fallback is checked against its own inputs, and its own fallback is
-                    // followed in turn, so a chain of fallbacks is walked; a match that names
-                    // itself as its fallback recurses without end.
-                    var fallBackOutputData = ProcessMatch(condition, logger, nextMatch, nameValues, true);
+                    // followed in turn, so a chain of fallbacks is walked; a match already on the
+                    // chain is not followed again.
+                    List<ProcessMatchForConditionOutput> fallBackOutputData = null;
+                    if (nextMatch != match && fallbackChain.Contains(nextMatch) == false)
+                    {
+                        fallbackChain.Add(match);
+                        try
+                        {
+                            fallBackOutputData = ProcessMatch(condition, logger, nextMatch, nameValues, true);
+                        }
+                        finally
+                        {
+                            fallbackChain.Remove(match);
+                        }
+                    }
                     if (fallBackOutputData != null && fallBackOutputData.Count > 0)
                     {
                         foreach (var data in fallBackOutputData)
