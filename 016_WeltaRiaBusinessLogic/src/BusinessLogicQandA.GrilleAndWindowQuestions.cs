@@ -159,8 +159,8 @@ namespace WeltaRia.BusinessLogic
 
                 // Locks when the question must cover every unit of a multi-unit window and more
                 // than one unit in the set carries it. The "select all units" hint tells the user
-                // why. This branch dereferences ParentWindowset without a null check.
-                if (oQ.RequireAllUnitsInWindowSetSelected && oW.NumberOfUnits > 1 && oW.ParentWindowset.WindowQuestionCount(oQ.BackendName, false) > 1)
+                // why. A window without a parent set does not lock here.
+                if (oQ.RequireAllUnitsInWindowSetSelected && oW.NumberOfUnits > 1 && oW.ParentWindowset != null && oW.ParentWindowset.WindowQuestionCount(oQ.BackendName, false) > 1)
                 {
                     bLock = true;
                     strDisplayNameWithIndicator += " " + Strings.SelectAllUnits;
