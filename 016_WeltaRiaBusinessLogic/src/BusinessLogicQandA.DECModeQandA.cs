@@ -541,11 +541,12 @@ namespace WeltaRia.BusinessLogic
                     if (!generateDECParams.InSelectedUnitMode)
                     {
                         string wrappingSectionName = generateDECParams.ConfiguratorConfig.MullGroupDisplayText;
+                        var wrappingQAGroup = hasSelectedWindows ? generateDECParams.SelectedWindows[0].WrappingQAGroup : null;
                         // A non-default wrapping category display name overrides
                         // MullGroupDisplayText.
-                        if (!generateDECParams.SelectedWindows[0].WrappingQAGroup.DefaultDisplayName) //Setting wrapping category display name in indigo will get preference over all, including MullGroupDisplayText
+                        if (wrappingQAGroup != null && !wrappingQAGroup.DefaultDisplayName) //Setting wrapping category display name in indigo will get preference over all, including MullGroupDisplayText
                         {
-                            wrappingSectionName = generateDECParams.SelectedWindows[0].WrappingQAGroup.DisplayName;
+                            wrappingSectionName = wrappingQAGroup.DisplayName;
                         }
                         if (isMultipleWindowGroups)
                         {
@@ -566,8 +567,8 @@ namespace WeltaRia.BusinessLogic
                         sectionInfoWindowGroup.SectionType = QuestionSectionType.Wrapping;
                         sectionInfoWindowGroup.Wrapping = windowGroupMullWindowGroup;
                         sectionInfoWindowGroup.WrappingIndex = windowGroupMullIndex;
-                        sectionInfoWindowGroup.GroupOrder = (generateDECParams.SelectedWindows[0].WrappingQAGroup.GroupOrder == 0) ? int.MaxValue : generateDECParams.SelectedWindows[0].WrappingQAGroup.GroupOrder;
-                        sectionInfoWindowGroup.ExpandedByDefault = (generateDECParams.SelectedWindows[0].WrappingQAGroup.CurrentState == ExpandedState.DEFAULT_TO_EXPANDED);
+                        sectionInfoWindowGroup.GroupOrder = (wrappingQAGroup == null || wrappingQAGroup.GroupOrder == 0) ? int.MaxValue : wrappingQAGroup.GroupOrder;
+                        sectionInfoWindowGroup.ExpandedByDefault = (wrappingQAGroup == null || wrappingQAGroup.CurrentState == ExpandedState.DEFAULT_TO_EXPANDED);
                         sectionInfoWindowGroup.UniqueIdentifier = SELECTED_UNITS_WRAPPING_SECTION_ID;
                     }
 
@@ -790,19 +791,21 @@ namespace WeltaRia.BusinessLogic
                     }
                     else
                     {
-                        // Start with null so the first mull's comment is always taken. For
+                        // The first mull's comment, even an empty one, is always taken. For
                         // example, with comments "A", "A" and "B" the result is AnswersDiffer, and
                         // with "A" and "A" it is "A".
                         answerText = null;
+                        bool isFirstMull = true;
                         foreach (AMullWindowGroup mullWindowGroup in generateDECParams.WindowGroup.mullWindowGroups)
                         {
                             string thisAnswerText = mullWindowGroup.CommonDLL.CommentRoomField;
                             //Only want to save an answer if they're all the same.  Otherwise saving the answer from the last one over and over.
-                            if (String.IsNullOrEmpty(answerText))
+                            if (isFirstMull)
                             {
                                 answerText = thisAnswerText;
+                                isFirstMull = false;
                             }
-                            else if (answerText != thisAnswerText)
+                            else if ((answerText ?? string.Empty) != (thisAnswerText ?? string.Empty))
                             {
                                 answerText = Strings.AnswersDiffer;
                             }
