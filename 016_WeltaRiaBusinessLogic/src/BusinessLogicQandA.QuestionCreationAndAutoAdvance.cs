@@ -719,9 +719,9 @@ namespace WeltaRia.BusinessLogic {
 				}
 			}
 
-			// Null is returned when doAutoAdvance is false or when no stop-worthy question
-			// follows.
-			return questionToAutoAdvanceTo;
+			// When doAutoAdvance is false the matched previous question is returned; otherwise
+			// null is returned when no stop-worthy question follows.
+			return doAutoAdvance ? questionToAutoAdvanceTo : questionToSelect;
 		}
 
 		/// <summary>
