@@ -654,13 +654,11 @@ namespace WeltaRia.BusinessLogic
                             {
                                 if (a.ID == AnswerID && a.Visible)
                                 {
-                                    // ret holds only the outcome for the last unit that has the
-                                    // question. An earlier unit that changed can be overwritten by
-                                    // a later unit that was unchanged, which would skip the refill
-                                    // below.
-                                    ret = a != qcheck.CurrentAnswer;
-                                    if (!ret)
+                                    // ret is set once any unit that has the question changes, so
+                                    // the refill below runs after any change.
+                                    if (a == qcheck.CurrentAnswer)
                                         break;
+                                    ret = true;
                                     w.Grilleapp.TrackQuestionChange(qcheck, a, answeredby);
                                     break;
                                 }
@@ -733,9 +731,9 @@ namespace WeltaRia.BusinessLogic
                             }
                             else if (qcheck.QuestionType == QuestionTypes.FreeText)
                             {
-                                ret = sAnswer != qcheck.CurrentStringValue;
-                                if (!ret)
+                                if (sAnswer == qcheck.CurrentStringValue)
                                     break;
+                                ret = true;
                                 w.Grilleapp.TrackQuestionChange(qcheck, sAnswer, answeredby);
                                 break;
                             }
@@ -747,9 +745,9 @@ namespace WeltaRia.BusinessLogic
                                 {
                                     if (a.DisplayName.Equals(sAnswer) && a.Visible)
                                     {
-                                        ret = a != qcheck.CurrentAnswer;
-                                        if (!ret)
+                                        if (a == qcheck.CurrentAnswer)
                                             break;
+                                        ret = true;
                                         w.Grilleapp.TrackQuestionChange(qcheck, a, answeredby);
                                         break;
                                     }
@@ -821,9 +819,9 @@ namespace WeltaRia.BusinessLogic
                                 }
                                 else if (qcheck.QuestionType == QuestionTypes.FreeText)
                                 {
-                                    ret = sAnswer != qcheck.CurrentStringValue;
-                                    if (!ret)
+                                    if (sAnswer == qcheck.CurrentStringValue)
                                         break;
+                                    ret = true;
                                     w.Grillepattern.TrackQuestionChange(qcheck, sAnswer, answeredBy);
                                     break;
                                 }
@@ -835,9 +833,9 @@ namespace WeltaRia.BusinessLogic
                                     {
                                         if (a.DisplayName.Equals(sAnswer) && a.Visible)
                                         {
-                                            ret = a != qcheck.CurrentAnswer;
-                                            if (!ret)
+                                            if (a == qcheck.CurrentAnswer)
                                                 break;
+                                            ret = true;
                                             w.Grillepattern.TrackQuestionChange(qcheck, a, answeredBy);
                                             break;
                                         }
