@@ -307,7 +307,7 @@ namespace WeltaRia.BusinessLogic
 					{
 						for (int i = 0; i < ((ArrayList)windowGroup.mullWindowGroups).Count; i++)
 						{
-							BusinessLogicDEC.SetCustomProcessComment(windowGroup, wrappingIndex, newAnswer);
+							BusinessLogicDEC.SetCustomProcessComment(windowGroup, i, newAnswer);
 							triggerChange = true;
 						}
 					}
