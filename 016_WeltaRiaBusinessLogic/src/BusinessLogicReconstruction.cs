@@ -152,11 +152,9 @@ namespace WeltaRia.BusinessLogic
 			ReconstructWindowGroupInfo reconstructInfo,
 			PKTestingReconstructConfigurationOutput outputResults)
 		{
-			// The loop has no upper bound of its own: it ends only when
-			// ReconstructProductSelectionQuestion returns true, so it relies on the configured
-			// section offering a question at each index up to that point; an index past
-			// SubQuestions would throw.
-			for (int i = 0; i >= 0; i++)
+			// The loop ends when ReconstructProductSelectionQuestion returns true or when the
+			// configured section has no question left at the next index.
+			for (int i = 0; i < configuredSection.SubQuestions.Count; i++)
 			{
 				// Index i is used both to read the configured question and, inside
 				// AnswerProductSelectionQuestion, to address the new product selection section, so
@@ -979,8 +977,13 @@ namespace WeltaRia.BusinessLogic
 			string errorString = string.Empty;			
 			for (int i = 0; i < originalQuestionSections.Count; i++)
 			{
-				// Sections are compared by position; this assumes the new list has at least as
-				// many sections as the original, or the index will throw.
+				// Sections are compared by position; a new list with fewer sections than the
+				// original is reported as a mismatch.
+				if (i >= reconstructInfo.NewQuestionSections.Count)
+				{
+					errorString = "Section counts don't match. Original section count: " + originalQuestionSections.Count + " new count: " + reconstructInfo.NewQuestionSections.Count;
+					break;
+				}
 				errorString = CompareSections(originalQuestionSections[i], reconstructInfo.NewQuestionSections[i]);
 				
 				// If we have error, get out of loop
