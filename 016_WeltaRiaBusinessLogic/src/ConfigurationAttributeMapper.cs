@@ -99,9 +99,9 @@ namespace WeltaRia.BusinessLogic
                   foreach (AWindow subUnit in localSubUnitList)
                   {
                     // CheckAttributeInQuestionGroupList returns null when no group has the
-                    // recorded backend name, and reading MappingResult from it then throws.
+                    // recorded backend name; such a sub unit is skipped.
                     localResult = CheckAttributeInQuestionGroupList(result, subUnit.QuestionGroups);
-                    if (localResult.MappingResult != MappingResults.NameAndValueMapped)
+                    if (localResult != null && localResult.MappingResult != MappingResults.NameAndValueMapped)
                     {
                       break;
                     }
@@ -705,7 +705,7 @@ namespace WeltaRia.BusinessLogic
               {
                 localResult.MappingValueActual = "Unanswered";
               }
-              else if (question.CurrentAnswer.BackendName == result.Answer.BackendName)
+              else if (result.Answer != null && question.CurrentAnswer.BackendName == result.Answer.BackendName)
               {
                 localResult.MappingResult = MappingResults.NameAndValueMapped;
               }
@@ -845,8 +845,12 @@ namespace WeltaRia.BusinessLogic
       foreach (MIREVELWrapping wrapping in wrappingList)
       {
         AttributeMappingResult localResult = CheckAttributeInQuestionGroupList(result, wrapping.QuestionGroups);
-        // Unlike the map pass, a null from CheckAttributeInQuestionGroupList is dereferenced here
-        // and throws when a wrapping lacks the group.
+        // A null from CheckAttributeInQuestionGroupList means this wrapping lacks the group, so it
+        // is skipped.
+        if (localResult == null)
+        {
+          continue;
+        }
         switch (localResult.MappingResult)
         {
           case MappingResults.NameMapped:
