@@ -1157,11 +1157,11 @@ namespace WeltaRia.BusinessLogic
                             {
                                 if (questionInformation.TargetWindows != null)
                                 {
-                                    // An empty TargetWindows list throws here; the caller must
-                                    // supply at least one target.
-                                    var firstWS = questionInformation.TargetWindows[0].ParentWindowset;
+                                    // An empty TargetWindows list leaves no first set, so no grid
+                                    // is allowed.
+                                    var firstWS = questionInformation.TargetWindows.Count > 0 ? questionInformation.TargetWindows[0].ParentWindowset : null;
 
-                                    if (questionInformation.TargetWindows.Count == firstWS.Windows.Count)
+                                    if (firstWS != null && questionInformation.TargetWindows.Count == firstWS.Windows.Count)
                                     {
                                         allowGrid = true;
 
@@ -1194,10 +1194,10 @@ namespace WeltaRia.BusinessLogic
                                     WS = questionInformation.Windowset;
                                     retVal = AnswerGridDimensionTypes.WindowsetCallSize;
                                 }
-                                else if (questionInformation.QuestionClass == QuestionClass.CommonDimension)
+                                else if (questionInformation.QuestionClass == QuestionClass.CommonDimension && questionInformation.TargetWindows != null &&
+                                    questionInformation.TargetWindows.Count > 0)
                                 {
-                                    // Common dimensions use the first target's set, so
-                                    // TargetWindows must not be null or empty here.
+                                    // Common dimensions use the first target's set.
                                     WS = questionInformation.TargetWindows[0].ParentWindowset;
                                     retVal = AnswerGridDimensionTypes.WindowCallSize;
                                 }
